@@ -1,0 +1,54 @@
+using System;
+using System.Drawing;
+using System.Reflection;
+using System.Resources;
+
+namespace Brivelin.PlugIns.Diagnostics
+{
+	/// <summary>
+	/// Enables loading and retrieval of resources in the current assembly that are used in common
+	/// functions.
+	/// </summary>
+	public sealed class ResourceHelper
+	{
+		private	static ResourceManager	Resources;
+		private	static ResourceManager	Bitmaps;
+		private	static ResourceManager	Guids;
+
+		/// <summary>
+		/// All three managers read resource files embedded in this assembly; a missing name makes
+		/// the Get methods return null or throw when the result is used.
+		/// </summary>
+		static ResourceHelper()
+		{
+			Resources = new ResourceManager("Brivelin.PlugIns.Diagnostics.Diagnostics.Resources", typeof(ResourceHelper).Assembly);
+			Bitmaps = new ResourceManager("Brivelin.PlugIns.Diagnostics.Diagnostics.Bitmaps", typeof(ResourceHelper).Assembly);
+			Guids = new ResourceManager("Brivelin.PlugIns.Diagnostics.Diagnostics.Guids", typeof(ResourceHelper).Assembly);
+		}
+
+		/// <summary>
+		/// Never constructed.
+		/// </summary>
+		public ResourceHelper()
+		{}
+
+		public	static Bitmap LoadBitmap(string name)
+		{
+			// The stored image is copied into a new Bitmap, so callers may dispose the result
+			// without affecting the cached resource.
+			return new Bitmap((Image) Bitmaps.GetObject(name));
+		}
+		
+		public	static string GetString(string name)
+		{
+			return Resources.GetString(name);
+		}
+		
+		public	static Guid GetGuid(string guidName)
+		{
+			// The resource string must be in a form Guid accepts, otherwise the constructor
+			// throws.
+			return new Guid(Guids.GetString(guidName));
+		}
+	}
+}

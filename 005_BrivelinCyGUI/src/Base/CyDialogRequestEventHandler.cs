@@ -1,0 +1,7 @@
+namespace Brivelin.CyGUI.Base
+{
+    /// <summary>
+    /// Carries a dialog request, see DialogRequestType.
+    /// </summary>
+    public delegate void CyDialogRequestEventHandler(object sender, CyDialogRequestEventArgs e);
+}

@@ -1,0 +1,7 @@
+namespace Brivelin.CyGUI.Base
+{
+    /// <summary>
+    /// Raised when focus tabs out of a dialog page.
+    /// </summary>
+    public delegate void CyPageTabOutHandler(object sender, CyPageTabOutEventArgs e);
+}

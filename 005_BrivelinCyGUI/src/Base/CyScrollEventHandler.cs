@@ -1,0 +1,7 @@
+namespace Brivelin.CyGUI.Base
+{
+    /// <summary>
+    /// Raised when a scroll happens.
+    /// </summary>
+    public delegate void CyScrollEventHandler(object sender, CyScrollEventArgs e);
+}

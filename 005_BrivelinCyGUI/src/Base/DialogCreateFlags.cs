@@ -1,0 +1,23 @@
+using System;
+
+namespace Brivelin.CyGUI.Base
+{
+    /// <summary>
+    /// Bit flags that can be combined with |. Bit 0x08 is not used, and None means no optional
+    /// buttons.
+    /// </summary>
+    [Flags]
+	public enum DialogCreateFlags
+    {
+        None               = 0x00,
+        ApplyButton        = 0x01,
+        DefaultButton      = 0x02,
+        HelpButton         = 0x04,
+        PresetNewButton    = 0x10,
+        PresetOpenButton   = 0x20,
+        PresetSaveButton   = 0x40,
+        SizableArrow       = 0x100, 
+        Preview3DButton    = 0x200,
+        OptionsButton	   = 0x400
+    };
+}

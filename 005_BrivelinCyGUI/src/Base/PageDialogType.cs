@@ -1,0 +1,11 @@
+namespace Brivelin.CyGUI.Base
+{
+	/// <summary>
+	/// Says whether pages are shown as a list or as a tree.
+	/// </summary>
+	public enum PageDialogType
+	{
+        ListDialog,
+        TreeDialog
+	}
+}

@@ -1,0 +1,12 @@
+namespace Brivelin.CyGUI.Base
+{
+	/// <summary>
+	/// The grammatical form for GetTypeName.
+	/// </summary>
+	public enum TypeNameCase
+	{
+        Singular,
+		Plural,
+        Genitive
+	}
+}

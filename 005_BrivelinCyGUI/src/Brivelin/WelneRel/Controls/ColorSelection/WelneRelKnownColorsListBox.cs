@@ -1,0 +1,14 @@
+namespace Brivelin.WelneRel.Controls.ColorSelection
+{
+    /// <summary>
+	/// Implement our Known Colors as a ListBox
+	/// </summary>
+	internal class WelneRelKnownColorsListBox :
+		WelneRelColorListBox
+	{
+		public WelneRelKnownColorsListBox()
+		{
+			this.Items.AddRange(WelneRelKnownColors.Colors());
+		}
+	}
+}

@@ -1,0 +1,14 @@
+namespace Brivelin.WelneRel.Controls.ColorSelection
+{
+    /// <summary>
+    /// Lists every SystemColors property, in the order reflection returns them.
+    /// </summary>
+    internal class WelneRelSystemColorsListBox :
+		WelneRelColorListBox
+	{
+		public WelneRelSystemColorsListBox()
+		{
+			this.Items.AddRange(WelneRelKnownColors.ColorTable());
+		}
+	}
+}

@@ -1,0 +1,18 @@
+namespace Brivelin.CyGUI.Controls
+{
+    /// <summary>
+    /// The categories of catalog content.
+    /// </summary>
+    public enum CatalogCategoryType
+    {
+        Objects,
+        Textures,
+        Materials,
+        Projects,
+        Backgrounds,
+        NormalMaps,
+        Graphics2D,
+        Patterns,
+        AECElements
+    }
+}

@@ -1,0 +1,14 @@
+namespace Brivelin.CyGUI.Controls.CatalogTreeView
+{
+    /// <summary>
+    /// The kinds of catalog tree nodes.
+    /// </summary>
+    public enum CatalogTreeNodeType
+    {
+        Producer,
+        Category,
+        Product,
+        Information,
+        Presentation
+    }
+}

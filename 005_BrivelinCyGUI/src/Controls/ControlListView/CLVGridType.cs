@@ -1,0 +1,11 @@
+namespace Brivelin.CyGUI.Controls.ControlListView
+{
+    /// <summary>
+    /// The grid drawing mode.
+    /// </summary>
+    public enum CLVGridType
+    {
+        Normal,
+        OnExists
+    }
+}

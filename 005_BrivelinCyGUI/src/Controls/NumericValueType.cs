@@ -1,0 +1,22 @@
+namespace Brivelin.CyGUI.Controls
+{
+	/// <summary>
+	/// Selects the unit kind a numeric control shows and converts.
+	/// </summary>
+	public enum NumericValueType
+	{
+        Common,
+        Length,
+        Angle,
+        Percentage,
+        Density,
+        WeightDensity,
+        ThermalConductivity,
+        ThermalCapacity,
+        Stress,
+        Ratio,
+        Area,
+        Volume,   
+        CustomHatchDistance
+	}
+}

@@ -1,0 +1,15 @@
+namespace Brivelin.CyGUI.Drawing
+{
+	/// <summary>
+	/// How a line is drawn.
+	/// </summary>
+	public enum LineStyle
+	{
+        Empty,
+        Solid,
+        Filled,
+        DIN_128_21,
+        CustomTemplate,
+        CustomTemplateExcursion
+	}
+}

@@ -1,0 +1,4 @@
+namespace Brivelin.CyGUI.Drawing
+{
+	public delegate void PropertiesChangedEventHandler(object sender, PropertiesPreviewEventArgs e);
+}

@@ -1,0 +1,36 @@
+using System.Resources;
+using System.Drawing;
+
+namespace Brivelin.CyGUI {
+    /// <summary>
+    /// Static access to three embedded resource sets in this assembly: strings, bitmaps and GUID
+    /// texts.
+    /// </summary>
+    public sealed class ResourceHelper {
+	    static ResourceManager resourceManager;
+	    static ResourceManager bitmapResMan;
+	    static ResourceManager guidResMan;
+	    static ResourceHelper () {
+            resourceManager = new ResourceManager (StringProtection.StringTable.Get(6371), typeof (ResourceHelper).Assembly);
+            bitmapResMan = new ResourceManager (StringProtection.StringTable.Get(6436), typeof (ResourceHelper).Assembly);
+            guidResMan = new ResourceManager (StringProtection.StringTable.Get(6499), typeof (ResourceHelper).Assembly);
+        }
+
+        public ResourceHelper () {
+        }
+
+        public static Bitmap LoadBitmap (string name) {
+            // Returns a new Bitmap copy, which the caller owns and must dispose.
+            return new Bitmap ((Image)bitmapResMan.GetObject (name));
+        }
+
+        public static string GetString (string name) {
+            return resourceManager.GetString (name);
+        }
+
+        public static System.Guid GetGuid (string guidName) {
+            // The stored string must be in a format Guid accepts, or the constructor throws.
+            return new System.Guid (guidResMan.GetString (guidName));
+        }
+    }
+}

@@ -1,0 +1,48 @@
+using System;
+using Brivelin.AECPlus.Elements.Roof;
+namespace A
+{
+    /// <summary>
+    /// Typed list of section unions, indexed by insertion order.
+    /// </summary>
+    class SectionUnionCollection : System.Collections.CollectionBase
+    {
+        public SectionUnionCollection() { }
+
+        public int Add(CL union)
+        {
+            return List.Add(union);
+        }
+
+        public int Add(BaseRoofSection slope1, BaseRoofSection slope2)
+        {
+            // Pairing a section with itself is refused and returns -1 in place of an index.
+            if (slope1.Equals(slope2))  return -1;
+            return List.Add(new ParallelSectionUnion(slope1, slope2));
+        }
+
+        /// <summary>
+        /// Returns the first union that holds either section on either side, not only a union
+        /// holding both; null when none matches.
+        /// </summary>
+        public CL Find(BaseRoofSection section1, BaseRoofSection section2)
+        {
+            foreach (CL union in List)
+            {
+                if (union.gx.Equals(section1) || union.gx.Equals(section2)) return union;
+                if (union.gy != null)
+                {
+                    if (union.gy.Equals(section1) || union.gy.Equals(section2)) return union;
+                }
+            }
+            return null;
+        }
+
+
+        public CL this[int index]
+        {
+            get { return (CL)List[index]; }
+            set { List[index] = value; }
+        }
+    }
+}

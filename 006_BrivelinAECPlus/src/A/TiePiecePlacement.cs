@@ -1,0 +1,65 @@
+using System;
+
+using Brivelin.CyMath;
+using Brivelin.AECPlus.BatiRoof;
+
+using Brivelin.AECPlus.Elements.Beams;
+using Brivelin.AECPlus.Elements.Roof;
+namespace A
+{
+    /// <summary>
+    /// Placement of a tie piece between two planes, with an optional parent placement.
+    /// </summary>
+    class TiePiecePlacement
+    {
+        public TiePiece TiePiece = null;
+        public int Index = -1;
+        public HL Planes = null;
+        public TiePiecePlacement Parent = null;
+        public BeamTiePiece Beam = null;
+        public bool FirstFlag = false;
+        public bool SecondFlag = false;
+
+        public TiePiecePlacement(TiePiece tiePiece, PlanePN firstPlane, PlanePN secondPlane)
+        {
+            TiePiece = tiePiece;
+            Planes = new HL(firstPlane, secondPlane);
+        }
+
+        public TiePiecePlacement(TiePiece tiePiece, PlanePN firstPlane, PlanePN secondPlane, TiePiecePlacement parent)
+        {
+            TiePiece = tiePiece;
+            Parent = parent;
+            Planes = new HL(firstPlane, secondPlane);
+        }
+
+        /// <summary>
+        /// Clones both planes but shares the tie piece and the parent. Index, Beam and the flags
+        /// return to their defaults.
+        /// </summary>
+        public TiePiecePlacement Copy()
+        {
+            PlanePN firstPlane = Planes.L.Clone() as PlanePN;
+            PlanePN secondPlane = Planes.M.Clone() as PlanePN;
+            return new TiePiecePlacement(TiePiece, firstPlane, secondPlane, Parent);
+        }
+
+        /// <summary>
+        /// True when the plane pair holds at least one result; false when no planes are set.
+        /// </summary>
+        public bool HasResult
+        {
+            get
+            {
+                if (Planes != null)
+                {
+                    if (Planes.go != null || Planes.gp != null)
+                    {
+                        return true;
+                    }
+                }
+                return false;
+            }
+        }
+    }
+}

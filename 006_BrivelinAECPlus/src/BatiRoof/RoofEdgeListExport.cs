@@ -1,0 +1,34 @@
+using Brivelin.CyCore.Export;
+using System.Drawing.Imaging;
+using Brivelin.CyAEC;
+
+namespace Brivelin.AECPlus.BatiRoof {
+    /// <summary>
+    /// Report writer that exports the roof edge lengths per storey.
+    /// </summary>
+    public class RoofEdgeListExport : AECReportWriter {
+        public RoofEdgeListExport(ReportData reportProps)
+            : base(reportProps) {
+        }
+
+        public override ExportError Write(ExportMode exportMode) {
+
+            // Returns eProperties when the report data is not RoofEdgeListData.
+            RoofEdgeListData RoofEdgeListProps = Props as RoofEdgeListData;
+            if (RoofEdgeListProps == null)
+                return ExportError.eProperties;
+
+            RoofEdgeListElements RoofEdgeList = new RoofEdgeListElements(RoofEdgeListProps.RoofCollection);
+
+            genericExportList = RoofEdgeList.GetRoofEdgeList();
+
+            // A target file is chosen only in create mode. Other modes go straight to the base
+            // writer with the list already built.
+            if (exportMode == ExportMode.eCreate) {
+				if (!GetExportFile())
+					return ExportError.eFile;
+			}
+			return base.Write(exportMode);
+        }
+    }
+}

@@ -1,0 +1,13 @@
+using Brivelin.CyAEC.Elements.Beams;
+
+namespace Brivelin.AECPlus.Elements.BeamTools;
+
+/// <summary>
+/// Horizontal placement of a beam relative to the picked position.
+/// </summary>
+public enum ePlacePosTyp
+{
+    left,
+    center,
+    right
+}

@@ -1,0 +1,95 @@
+using System;
+
+namespace Brivelin.AECPlus.Elements.Beams;
+
+public enum eBeamCutType
+{
+    CutBeam,
+    CutAlongBeam
+}
+
+/// <summary>
+/// Drawing class for a beam.
+/// </summary>
+public enum eBeamDrawingType
+{
+    eBaseNcBeam,
+    eBeamAngleValley,
+    eBeamPurlin,
+    eBeamRafter,
+    eBeamTiePiece,
+    eBeamTrimmerJoint,
+    eBeamValleyBoard,
+    eBaseSteelGirder,
+    ePanelElement,
+    eBeamDoubleRafter
+}
+
+/// <summary>
+/// Beam orientation and how its vertical end cut is made.
+/// </summary>
+public enum eBeamOrientation
+{
+    @global,
+    right_angeled,
+    vertikal_full_cut,
+    vertikal_middle_cut,
+    vertikal_not_cut
+}
+
+public enum eBeamPositionType
+{
+    eTimberPartsList,
+    eTimberJoineryMachineList
+}
+
+/// <summary>
+/// Bit flags; values can be combined.
+/// </summary>
+[Flags]
+public enum eBeamViewType
+{
+    noDetailSolid = 1,
+    systemAxis = 2,
+    placeAxis = 4
+}
+
+public enum eCustomTask
+{
+    eChangeSuppHeight,
+    eChangeGroundDis
+}
+
+public enum eDivideType
+{
+    between_variable,
+    between_invariable
+}
+
+/// <summary>
+/// Kinds of NC beam.
+/// </summary>
+public enum eNcBeamTypes
+{
+    FreeTimber,
+    RoofBattens
+}
+
+public enum eParts
+{
+    Start,
+    Middle,
+    End
+}
+
+/// <summary>
+/// Side on which a trimmer sits; unknow is the default value 0.
+/// </summary>
+public enum eTrimmerLocation
+{
+    unknow,
+    left,
+    right,
+    top,
+    bottom
+}

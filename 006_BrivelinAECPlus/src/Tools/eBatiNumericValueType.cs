@@ -1,0 +1,18 @@
+using Brivelin.CyGUI.Extras;
+using Brivelin.CyGUI.Skins;
+using Brivelin.PrilaZo;
+using Infragistics.Win;
+using Infragistics.Win.UltraWinEditors;
+using System.Windows.Forms;
+
+namespace Brivelin.AECPlus.Tools;
+
+/// <summary>
+/// Kind of number being typed in, which sets how it is handled.
+/// </summary>
+public enum eBatiNumericValueType
+{
+    Nothing,
+    Angle,
+    Length
+}

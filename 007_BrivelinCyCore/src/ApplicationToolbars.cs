@@ -1,0 +1,15 @@
+namespace Brivelin.CyCore
+{
+	/// <summary>
+	/// Summary description for ApplicationToolbars.
+	/// </summary>
+	public enum ApplicationToolbars
+	{
+		/// <summary>
+		/// Values select which toolbar ToolbarAddTool and related methods address.
+		/// </summary>
+		Standard = 0,
+		Window = 1,
+		View3D = 2
+	}
+}

@@ -1,0 +1,11 @@
+namespace Brivelin.CyCore.Measurement
+{
+	public enum MarginStyle
+	{
+		/// <summary>
+		/// Symbol drawn at the ends of a measure line.
+		/// </summary>
+		Slash,
+		Circle,
+	}
+}

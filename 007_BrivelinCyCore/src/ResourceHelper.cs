@@ -1,0 +1,62 @@
+using System;
+using System.Drawing;
+using System.Resources;
+using Brivelin.PrilaZo;
+
+namespace Brivelin.CyCore
+{
+	/// <summary>
+	/// This class provides values from the main Resource file.
+	/// </summary>
+	public sealed class ResourceHelper
+	{
+		#region Fields (3) 
+
+		private static ResourceManager strings;
+
+		private static ResourceManager images;
+
+		private static ResourceManager guids;
+
+		#endregion Fields 
+
+        #region Constructors (1) 
+
+
+		/// <summary>
+		/// All three managers read from this assembly's resources. A name that is not found makes
+		/// the lookup return null.
+		/// </summary>
+		static ResourceHelper()
+		{
+			strings = new ResourceManager(L1cr.L(20630), typeof(ResourceHelper).Assembly);
+			images = new ResourceManager(L1cr.L(20701), typeof(ResourceHelper).Assembly);
+			guids = new ResourceManager(L1cr.L(20766), typeof(ResourceHelper).Assembly);
+		}
+
+		#endregion Constructors 
+
+        #region Methods (3) 
+
+		public static Bitmap LoadBitmap(string name)
+		{
+			// Copies the resource image into a new Bitmap, so callers own and may dispose it. A
+			// missing name makes this throw.
+			return new Bitmap((Image)images.GetObject(name));
+		}
+
+		public static string GetString(string name)
+		{
+			return strings.GetString(name);
+		}
+		
+		public static Guid GetGuid(string guidName)
+		{
+			// Throws if the entry is missing or is not in a valid Guid format.
+			return new Guid(guids.GetString(guidName));
+		}
+
+        #endregion Methods 
+
+    }
+}

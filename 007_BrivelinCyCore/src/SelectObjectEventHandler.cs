@@ -1,0 +1,8 @@
+namespace Brivelin.CyCore
+{
+   /// <summary>
+   /// Handler for selection of an object.
+   /// </summary>
+   public delegate void SelectObjectEventHandler(object sender, SelectObjectEventArgs e);
+
+}

@@ -1,0 +1,176 @@
+using System;
+using System.Windows.Forms;
+
+using Brivelin.CyGUI.Base;
+using Brivelin.CyGUI.Controls;
+using Brivelin.CyGUI.Controls.ControlListView;
+
+using Brivelin.PrilaZo;
+
+namespace Brivelin.CyCore.Settings
+{
+    /// <summary>
+    /// Unit settings dialog page.
+    /// </summary>
+    public partial class UnitSettingsPage : CyUserDialogPage
+    {
+        #region Methods
+        /// <summary>
+        /// Overridden 
+        /// </summary>
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing)
+            {
+                if (components != null)
+                {
+                    components.Dispose();
+                }
+                // Clear is also run on dispose so the list view's per-row controls are released
+                // with the page.
+                Clear();
+            }
+            base.Dispose (disposing);
+        }
+		#endregion
+
+		#region Private Methods
+
+		/// <summary>
+		/// Updates dialog data.
+		/// </summary>
+		/// <param name="updateDialogData">True to update dialog data,
+		/// false otherwise</param>
+		/// <returns>Returns <see cref="UpdateDialogDataResult"/> indicating
+		/// result.
+		/// </returns>
+		protected override UpdateDialogDataResult UpdateDialogData(
+			bool updateDialogData)
+		{
+			if (updatingDialogData)
+				return UpdateDialogDataResult.Success;
+
+			UnitSettings data = Data as UnitSettings;
+
+			if (data == null)
+				return UpdateDialogDataResult.InvalidData;
+
+			// Set before controls are touched so change events fired by them do not start a nested
+			// transfer.
+			updatingDialogData = true;
+			UpdateDialogDataResult result;
+
+			try
+			{
+				if (updateDialogData)
+				{
+					// read values from dialog
+
+					// read from listview
+					for (int i = 0; i < data.Units.Length; ++i)
+					{
+						// Rows are matched to units by index; this relies on AddUnit having added
+						// one row per unit in array order.
+						CLVItem item = listViewUnitSettings.Items[i];
+						if (item != null)
+						{
+							ComboBox cb = item.SubItems[1].Control as ComboBox;
+							if (cb != null)
+								data.Units[i].SetPresentationDescription(cb.SelectedIndex);
+						}
+					}
+
+					// metric
+					if (this.useMetricCheckbox.Checked)
+						data.Flags |= UnitFlags.Metric;
+					else
+						data.Flags &= ~UnitFlags.Metric;
+
+					// decimal marks
+					if (this.useDecimalMarksCheckbox.Checked)
+						data.Flags |= UnitFlags.DecimalMarks;
+					else
+						data.Flags &= ~UnitFlags.DecimalMarks;
+
+					// precision
+					data.Precision = fractionalComboBox.SelectedPrecision;
+
+					result = UpdateDialogDataResult.UpdatedData;
+				}
+				else
+				{
+					// clear all controls
+					Clear();
+
+					// transfer values to dialog
+
+					// write to listview
+					foreach (Unit unit in data.Units)
+					{
+						AddUnit(unit);
+					}
+
+					// metric
+					this.useMetricCheckbox.Checked = (((int)data.Flags & (int)UnitFlags.Metric) == (int)UnitFlags.Metric);
+					this.useDecimalMarksCheckbox.Checked = (((int)data.Flags & (int)UnitFlags.DecimalMarks) == (int)UnitFlags.DecimalMarks);
+					this.fractionalComboBox.SelectedPrecision = data.Precision;
+
+					result = UpdateDialogDataResult.UpdatedUI;
+				}
+			}
+			finally
+			{
+				// Reset in finally so that an exception cannot leave the page stuck returning
+				// Success.
+				updatingDialogData = false;
+			}
+
+			// update preview
+			UpdatePreview();
+
+			return result;
+		}
+
+        private void UpdatePreview()
+        {
+            UnitSettings data = Data as UnitSettings;
+            if (data == null)
+            {
+                previewLabel.Text = "";
+                return;
+            }
+
+            // The preview always uses the unit at index 1.
+            Unit unit = data.Units[1];
+            if (unit == null)
+            {
+                previewLabel.Text = "";
+                return;
+            }
+
+            // store old values and set new
+            UnitFlags oldFlags = Unit.Flags;
+            FractionalPrecision oldPrecision = Unit.Precision;
+
+            // The static Unit settings are swapped temporarily so the preview shows the page's
+            // unsaved values without changing the global ones.
+            Unit.Flags = data.Flags;
+            Unit.Precision = data.Precision;
+
+            try
+            {
+                // update the label
+                previewLabel.Text = unit.FormatValue(2.3, true);
+            }
+            finally
+            {
+                // restore old values
+                Unit.Flags = oldFlags;
+                // Restored in finally so that a failing FormatValue cannot leave the preview's
+                // flags in force globally.
+                Unit.Precision = oldPrecision;
+            }
+        }
+        #endregion
+    }
+}

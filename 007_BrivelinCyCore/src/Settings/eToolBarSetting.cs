@@ -1,0 +1,16 @@
+namespace Brivelin.CyCore.Settings
+{
+	/// <summary>
+	/// Summary description for eToolBarSetting.
+	/// </summary>
+	public enum eToolBarSetting
+	{
+		/// <summary>
+		/// Setting values: visible is bit 0 and disable_tooltip is bit 1, so 3 means visible with
+		/// no tooltip.
+		/// </summary>
+		invisible			= 0x0000,
+		visible				= 0x0001,
+		disable_tooltip		= 0x0002,
+	}
+}

@@ -1,0 +1,24 @@
+namespace Brivelin.CyCore
+{
+   /// <summary>
+   /// Public enumeration of possible cursor drawing states that may occur.
+   /// Used in the 2D and 3D view's OnPaint event methods and the Snap method,
+   /// but not in older 2D display objects that still use a private state enum.
+   /// </summary>
+
+   public enum ViewUpdateReason
+   {
+      /// <summary>
+      /// Reason passed to UpdateView; drives whether the cursor is cleared, drawn or replaced.
+      /// </summary>
+      ClearCursor,
+      DrawCursor,
+      ReplaceCursor,
+      DrawOldCursor,
+      /// <summary>
+      /// Last member: requests a full repaint rather than a cursor-only update.
+      /// </summary>
+      InvalidateView
+   }
+
+}

@@ -1,0 +1,370 @@
+namespace Brivelin.CyApp
+{
+    using Infragistics.Win;
+    using Infragistics.Win.UltraWinStatusBar;
+    using Infragistics.Win.UltraWinToolbars;
+    using IO = Brivelin.PrilaZo.IO;
+    using System;
+    using System.Windows.Forms;
+    using ViewMap3D = Brivelin.CyCore.ViewMap3D;
+
+    public partial class MDIParent : System.Windows.Forms.Form, Brivelin.CyCore.IMDIParent
+    {
+        internal bool IsTabbedMdiEnabled
+        {
+            get
+            {
+                return this.cm.Enabled;
+            }
+        }
+
+        void UpdateViewTools(bool enabled,
+            ViewMap3D viewMap)
+        {
+            this.MainToolbarsManager.EventManager.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
+
+            try
+            {
+                UltraToolbar toolbar = this.bw;
+                ToolEnumerator enumerator = toolbar.Tools.GetEnumerator();
+
+                try
+                {
+                    while (enumerator.MoveNext())
+                    {
+                        ToolBase tool = enumerator.Current;
+                        tool.SharedProps.Enabled = enabled;
+                    }
+                }
+                finally
+                {
+                    (enumerator as IDisposable)?.Dispose();
+                }
+
+                if (enabled && viewMap != null)
+                {
+                    if (this.bw.Tools[A.MR.L(5587)] is PopupMenuTool displayMenu)
+                    {
+                        if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.Solid)
+                        {
+                            if (displayMenu.Tools[A.MR.L(5610)] is StateButtonTool displayTool)
+                            {
+                                displayTool.Checked = true;
+                                displayMenu.SharedProps.AppearancesSmall.Appearance.Image =
+                                    displayTool.SharedProps.AppearancesSmall.Appearance.Image;
+                            }
+                        }
+                        else if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.Wireframe)
+                        {
+                            if (displayMenu.Tools[A.MR.L(5627)] is StateButtonTool displayTool)
+                            {
+                                displayTool.Checked = true;
+                                displayMenu.SharedProps.AppearancesSmall.Appearance.Image =
+                                    displayTool.SharedProps.AppearancesSmall.Appearance.Image;
+                            }
+                        }
+                        else if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.Hiddenlines)
+                        {
+                            if (displayMenu.Tools[A.MR.L(5652)] is StateButtonTool displayTool)
+                            {
+                                displayTool.Checked = true;
+                                displayMenu.SharedProps.AppearancesSmall.Appearance.Image =
+                                    displayTool.SharedProps.AppearancesSmall.Appearance.Image;
+                            }
+                        }
+                        else if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.Textured)
+                        {
+                            if (displayMenu.Tools[A.MR.L(5685)] is StateButtonTool displayTool)
+                            {
+                                displayTool.Checked = true;
+                                displayMenu.SharedProps.AppearancesSmall.Appearance.Image =
+                                    displayTool.SharedProps.AppearancesSmall.Appearance.Image;
+                            }
+                        }
+                        else if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.TexturedWireframe)
+                        {
+                            if (displayMenu.Tools[A.MR.L(5702)] is StateButtonTool displayTool)
+                            {
+                                displayTool.Checked = true;
+                                displayMenu.SharedProps.AppearancesSmall.Appearance.Image =
+                                    displayTool.SharedProps.AppearancesSmall.Appearance.Image;
+                            }
+                        }
+                    }
+
+                    if (this.bw.Tools[A.MR.L(5731)] is StateButtonTool orthoTool)
+                        orthoTool.Checked = viewMap.IsOrtho;
+                    if (this.bw.Tools[A.MR.L(5750)] is StateButtonTool lightsTool)
+                        lightsTool.Checked = viewMap.InternalLightsOn;
+
+                    if (this.bw.Tools[A.MR.L(5779)] is PopupMenuTool backgroundMenu)
+                    {
+                        if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.Solid)
+                        {
+                            if (backgroundMenu.Tools[A.MR.L(5808)] is StateButtonTool backgroundTool)
+                            {
+                                backgroundTool.Checked = true;
+                                backgroundMenu.SharedProps.AppearancesSmall.Appearance.Image =
+                                    backgroundTool.SharedProps.AppearancesSmall.Appearance.Image;
+                                return;
+                            }
+                        }
+                        else if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.Gradient)
+                        {
+                            if (backgroundMenu.Tools[A.MR.L(5827)] is StateButtonTool backgroundTool)
+                            {
+                                backgroundTool.Checked = true;
+                                backgroundMenu.SharedProps.AppearancesSmall.Appearance.Image =
+                                    backgroundTool.SharedProps.AppearancesSmall.Appearance.Image;
+                                return;
+                            }
+                        }
+                        else if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.Bitmap)
+                        {
+                            if (backgroundMenu.Tools[A.MR.L(5852)] is StateButtonTool backgroundTool)
+                            {
+                                backgroundTool.Checked = true;
+                                backgroundMenu.SharedProps.AppearancesSmall.Appearance.Image =
+                                    backgroundTool.SharedProps.AppearancesSmall.Appearance.Image;
+                                return;
+                            }
+                        }
+                        else if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.BitmapWallpaper)
+                        {
+                            if (backgroundMenu.Tools[A.MR.L(5867)] is StateButtonTool backgroundTool)
+                            {
+                                backgroundTool.Checked = true;
+                                backgroundMenu.SharedProps.AppearancesSmall.Appearance.Image =
+                                    backgroundTool.SharedProps.AppearancesSmall.Appearance.Image;
+                                return;
+                            }
+                        }
+                        else if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.Gradients)
+                        {
+                            if (backgroundMenu.Tools[A.MR.L(5890)] is StateButtonTool backgroundTool)
+                            {
+                                backgroundTool.Checked = true;
+                                backgroundMenu.SharedProps.AppearancesSmall.Appearance.Image =
+                                    backgroundTool.SharedProps.AppearancesSmall.Appearance.Image;
+                                return;
+                            }
+                        }
+                        else if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.Texture)
+                        {
+                            if (backgroundMenu.Tools[A.MR.L(5917)] is StateButtonTool backgroundTool)
+                            {
+                                backgroundTool.Checked = true;
+                                backgroundMenu.SharedProps.AppearancesSmall.Appearance.Image =
+                                    backgroundTool.SharedProps.AppearancesSmall.Appearance.Image;
+                            }
+                        }
+                    }
+                }
+            }
+            finally
+            {
+                this.MainToolbarsManager.EventManager.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
+            }
+        }
+
+        void UpdateSettingsTools()
+        {
+            bool eventsEnabled = this.MainToolbarsManager.EventManager.IsEnabled(ToolbarEventIds.ToolValueChanged);
+
+            try
+            {
+                if (eventsEnabled)
+                    this.MainToolbarsManager.EventManager.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
+
+                if (this.bu.Tools[A.MR.L(5954)] is StateButtonTool gridTool)
+                    gridTool.Checked = Brivelin.CyCore.Application.Settings.Grid.Enabled;
+                if (this.bu.Tools[A.MR.L(5963)] is StateButtonTool snapTool)
+                    snapTool.Checked = Brivelin.CyCore.Application.Settings.Snap.Enabled;
+                if (this.bu.Tools[A.MR.L(5972)] is StateButtonTool lineWidthTool)
+                    lineWidthTool.Checked = Brivelin.CyCore.Application.Settings.Common.ShowLineWidth;
+                if (this.bu.Tools[A.MR.L(5999)] is StateButtonTool guidesTool)
+                    guidesTool.Checked = Brivelin.CyCore.Application.Settings.Common.ShowGuides;
+
+                this.WL();
+            }
+            finally
+            {
+                if (eventsEnabled)
+                    this.MainToolbarsManager.EventManager.SetEnabled(ToolbarEventIds.ToolValueChanged, true);
+            }
+        }
+
+        static void CheckToolInGroup(ToolBase checkedTool,
+            UltraToolbar toolbar,
+            bool visibleOnly)
+        {
+            ToolEnumerator enumerator = toolbar.Tools.GetEnumerator();
+            try
+            {
+                while (enumerator.MoveNext())
+                {
+                    ToolBase tool = enumerator.Current;
+                    if (visibleOnly)
+                    {
+                        if (tool.InstanceProps.Visible != DefaultableBoolean.True)
+                            continue;
+                    }
+
+                    if (tool is StateButtonTool stateTool)
+                        stateTool.Checked = stateTool == checkedTool;
+                }
+            }
+            finally
+            {
+                (enumerator as IDisposable)?.Dispose();
+            }
+
+            if (checkedTool.OwnerIsMenu)
+            {
+                if (checkedTool.OwningMenu is PopupMenuTool owningMenu)
+                {
+                    enumerator = owningMenu.Tools.GetEnumerator();
+                    try
+                    {
+                        while (enumerator.MoveNext())
+                        {
+                            ToolBase menuTool = enumerator.Current;
+                            if (visibleOnly)
+                            {
+                                if (menuTool.InstanceProps.Visible != DefaultableBoolean.True)
+                                    continue;
+                            }
+
+                            if (menuTool is StateButtonTool menuStateTool)
+                                menuStateTool.Checked = menuStateTool == checkedTool;
+                        }
+                    }
+                    finally
+                    {
+                        (enumerator as IDisposable)?.Dispose();
+                    }
+
+                    owningMenu.SharedProps.AppearancesSmall.Appearance.Image =
+                        checkedTool.SharedProps.AppearancesSmall.Appearance.Image;
+                    owningMenu.SharedProps.Caption = checkedTool.SharedProps.Caption;
+                }
+            }
+        }
+
+        void InitializeCatalogDirectories()
+        {
+            this.cw.RootDirectory = Brivelin.PrilaZo.GlobalConfig.CatalogPath;
+            this.cw.ObjectsDirectory =
+                IO.IOManager.IORegistry[IO.CyFileType.Object].DefaultPaths.GetDefaultPathListItem()
+                    .GetSubPath(Brivelin.PrilaZo.GlobalConfig.CatalogPath);
+
+            this.cw.TexturesDirectory =
+                IO.IOManager.IORegistry[IO.CyFileType.Texture].DefaultPaths.GetDefaultPathListItem()
+                    .GetSubPath(Brivelin.PrilaZo.GlobalConfig.CatalogPath);
+
+            this.cw.MaterialsDirectory =
+                IO.IOManager.IORegistry[IO.CyFileType.Material].DefaultPaths.GetDefaultPathListItem()
+                    .GetSubPath(Brivelin.PrilaZo.GlobalConfig.CatalogPath);
+
+            this.cw.Graphics2DDirectory =
+                IO.IOManager.IORegistry[IO.CyFileType.Graphics2D].DefaultPaths.GetDefaultPathListItem()
+                    .GetSubPath(Brivelin.PrilaZo.GlobalConfig.CatalogPath);
+
+            this.cw.AECDirectory =
+                Brivelin.PrilaZo.GlobalConfig.AECPaths.GetDefaultPathListItem()
+                    .GetSubPath(Brivelin.PrilaZo.GlobalConfig.CatalogPath);
+        }
+
+        void CreateStatusPanels()
+        {
+            UltraStatusPanel panel = this.bo.Panels.Add(PanelStyle.Text);
+            panel.SizingMode = PanelSizingMode.Spring;
+            this.cg = panel;
+
+            panel = this.bo.Panels.Add(PanelStyle.Text);
+            panel.SizingMode = PanelSizingMode.Fixed;
+            panel.Width = 80;
+            this.ch = panel;
+
+            panel = this.bo.Panels.Add(PanelStyle.Text);
+            panel.SizingMode = PanelSizingMode.Fixed;
+            panel.Width = 80;
+            this.ci = panel;
+
+            panel = this.bo.Panels.Add(PanelStyle.Text);
+            panel.SizingMode = PanelSizingMode.Fixed;
+            panel.Width = 80;
+            this.cj = panel;
+        }
+
+        void InitializeTabbedMdi()
+        {
+            this.cm.TabGroupSettings.MaxTabWidth = 150;
+            this.cm.TabSettings.TabAppearance.TextTrimming = TextTrimming.EllipsisWord;
+            this.cm.SplitterBorderStyle = UIElementBorderStyle.None;
+            this.cm.SplitterWidth = 3;
+
+            if (this.MainToolbarsManager.Tools[A.MR.L(6020)] is StateButtonTool tabbedTool)
+                this.cm.Enabled = tabbedTool.Checked;
+        }
+
+        void SetToolState(ToolBase tool,
+            bool keepHidden,
+            bool enabled,
+            bool visible,
+            bool includeMenus,
+            System.Collections.ArrayList excludedKeys)
+        {
+            try
+            {
+                if (excludedKeys != null)
+                {
+                    for (int index = 0; index < excludedKeys.Count; index++)
+                    {
+                        if (tool.Key == (string)excludedKeys[index])
+                            return;
+                    }
+                }
+
+                if (tool is PopupMenuTool menu)
+                {
+                    if (includeMenus)
+                    {
+                        if (!(tool.InstanceProps.Visible == DefaultableBoolean.False && keepHidden))
+                        {
+                            tool.SharedProps.Enabled = enabled;
+                            tool.InstanceProps.Visible = visible
+                                ? DefaultableBoolean.True
+                                : DefaultableBoolean.False;
+                        }
+                    }
+
+                    ToolEnumerator enumerator = menu.Tools.GetEnumerator();
+                    try
+                    {
+                        while (enumerator.MoveNext())
+                        {
+                            ToolBase child = enumerator.Current;
+                            this.SetToolState(child, keepHidden, enabled, visible, includeMenus, excludedKeys);
+                        }
+                    }
+                    finally
+                    {
+                        (enumerator as IDisposable)?.Dispose();
+                    }
+                }
+                else if (!(tool.InstanceProps.Visible == DefaultableBoolean.False && keepHidden))
+                {
+                    tool.SharedProps.Enabled = enabled;
+                    tool.InstanceProps.Visible = visible
+                        ? DefaultableBoolean.True
+                        : DefaultableBoolean.False;
+                }
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(ex.Message);
+            }
+        }
+    }
+}

@@ -1,0 +1,7 @@
+namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
+{
+    /// <summary>
+    /// How a drawing element is rendered.
+    /// </summary>
+    public enum eDrawingElementRepresentationMode { nothing, onlyOutline, replacementRepresentation, boundarys,adiabat }
+}

@@ -1,0 +1,60 @@
+using System.Reflection;
+using System.Resources;
+using System.Windows.Forms;
+using System.Drawing;
+
+using Brivelin.CyCore.Visualization;
+
+namespace Brivelin.PlugIns.PsiTherm3D
+{
+    /// <summary>
+    /// Static access to this assembly's localized strings and embedded bitmaps.
+    /// </summary>
+    public sealed class ResourceHelper
+    {
+        private static System.Resources.ResourceManager GetSoResMan;
+
+        static ResourceHelper()
+        {
+            // The resource manager is created once per process, on first use of the class.
+            GetSoResMan = new System.Resources.ResourceManager("Brivelin.PlugIns.PsiTherm3D.PsiTherm3DResources", typeof(ResourceHelper).Assembly);
+        }
+        
+        public ResourceHelper()
+        {}
+
+        public static Bitmap LoadBitmap(string name)
+        {
+            // Bitmaps are looked up as manifest resources under the PsiTherm3D type's namespace
+            // with a "Bmps." prefix; an unknown name throws.
+            return new Bitmap(typeof(PsiTherm3D), "Bmps." + name);
+        }
+
+        public static Bitmap LoadBitmap(string name, int size)
+        {
+            // Scales the loaded image to a square of the given size. The intermediate bitmap is
+            // not disposed.
+            return new Bitmap(new Bitmap(typeof(PsiTherm3D), "Bmps." + name), size, size);
+        }
+
+        public static Bitmap LoadBitmap(string name, int sizeX, int sizeY)
+        {
+            return new Bitmap(new Bitmap(typeof(PsiTherm3D), "Bmps." + name), sizeX, sizeY);
+        }
+
+        public static string GetString(string name)
+        {
+            try
+            {
+                string retVal = GetSoResMan.GetString(name);
+                // A missing key, or any exception, yields the key itself, so callers always get a
+                // non-null text.
+                return ((retVal == null)) ? name : retVal;
+            }
+            catch
+            {
+                return name;
+            }
+        }
+    }
+}

@@ -1,0 +1,74 @@
+Namespace Start
+Partial Class Form_Waermebruecke_Detail
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Text_Psi_Wert As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label_Psi_Wert As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Text_Leitwert_L2D As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label_L2D As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Text_f_Rsi As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label_f_Rsi As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Text_CriticalTemperature As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label_CriticalTemperature As System.Windows.Forms.Label
+    Friend WithEvents UltraPictureBox4 As Infragistics.Win.UltraWinEditors.UltraPictureBox
+    Friend WithEvents UltraPictureBox3 As Infragistics.Win.UltraWinEditors.UltraPictureBox
+    Friend WithEvents UltraPictureBox2 As Infragistics.Win.UltraWinEditors.UltraPictureBox
+    Friend WithEvents UltraPictureBox1 As Infragistics.Win.UltraWinEditors.UltraPictureBox
+    Friend WithEvents ListView_L2D As System.Windows.Forms.ListView
+    Friend WithEvents MenuStrip4 As System.Windows.Forms.MenuStrip
+    Friend WithEvents Menu_L2D_Neu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Menu_L2D_Bearbeiten As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Menu_L2D_Loeschen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Menu_L2D_Hochschieben As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Menu_L2D_Runterschieben As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Group_Psi_Wert_Auswahl As Infragistics.Win.Misc.UltraGroupBox
+    Friend WithEvents Auswahl_L2D_Psi_Wert As System.Windows.Forms.ComboBox
+    Friend WithEvents Label_Psi_Wert_2 As System.Windows.Forms.Label
+    Friend WithEvents Einheit_Psi_Manuell As System.Windows.Forms.Label
+    Friend WithEvents Text_Psi_Manuell As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label_Psi_Manuell As System.Windows.Forms.Label
+    Friend WithEvents Label_Aktiv As System.Windows.Forms.Label
+    Friend WithEvents Check_Aktiv As DevComponents.DotNetBar.Controls.SwitchButton
+    Friend WithEvents Text_Formel_Werte As System.Windows.Forms.TextBox
+    Friend WithEvents Label_Formel As System.Windows.Forms.Label
+    Friend WithEvents Text_Formel As System.Windows.Forms.TextBox
+    Friend WithEvents Group_Bauteillaenge As Infragistics.Win.Misc.UltraGroupBox
+    Friend WithEvents PDFSymbol As DevComponents.DotNetBar.Controls.SymbolBox
+    Friend WithEvents UltraTabPageControl5 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents Group_Variante As Infragistics.Win.Misc.UltraGroupBox
+    Friend WithEvents Label_Ueberschrift_Varianten As System.Windows.Forms.Label
+    Friend WithEvents Switch_Variante_2 As DevComponents.DotNetBar.Controls.SwitchButton
+    Friend WithEvents Label_Varianten_2 As System.Windows.Forms.Label
+    Friend WithEvents Switch_Variante_1 As DevComponents.DotNetBar.Controls.SwitchButton
+    Friend WithEvents Label_Varianten_1 As System.Windows.Forms.Label
+    Friend WithEvents Switch_Variante_0 As DevComponents.DotNetBar.Controls.SwitchButton
+    Friend WithEvents Label_Hauptvariante As System.Windows.Forms.Label
+    Friend WithEvents Switch_Variante_3 As DevComponents.DotNetBar.Controls.SwitchButton
+    Friend WithEvents Label_Varianten_3 As System.Windows.Forms.Label
+    Friend WithEvents Switch_Variante_4 As DevComponents.DotNetBar.Controls.SwitchButton
+    Friend WithEvents Label_Varianten_4 As System.Windows.Forms.Label
+    Friend WithEvents UltraTabPageControl9 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents Group_Module As Infragistics.Win.Misc.UltraGroupBox
+    Friend WithEvents ListView_Module As System.Windows.Forms.ListView
+    Friend WithEvents MenuStrip5 As System.Windows.Forms.MenuStrip
+    Friend WithEvents Menu_Module_Neu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Menu_Module_Bearbeiten As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Menu_Module_Loeschen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Menu_Module_Hochschieben As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Menu_Module_Runterschieben As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents UltraTabPageControl10 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents Group_Berechnungen As Infragistics.Win.Misc.UltraGroupBox
+    Friend WithEvents ListView_Berechnungen As System.Windows.Forms.ListView
+    Friend WithEvents MenuStrip6 As System.Windows.Forms.MenuStrip
+    Friend WithEvents Menu_Berechnungen_Neu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Menu_Berechnungen_Bearbeiten As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Menu_Berechnungen_Loeschen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Menu_Berechnungen_Hochschieben As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Menu_Berechnungen_Runterschieben As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents UltraTabPageControl11 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents Group_Randbedingungen2 As Infragistics.Win.Misc.UltraGroupBox
+End Class
+End Namespace

@@ -1,0 +1,30 @@
+namespace Brivelin.CyAEC.Collections {
+    using Brivelin.CyAEC.Elements.Terrain;
+    
+    
+    /// <summary>
+    /// Supports simple iteration over a IBaseTerrainElementEnumerator.
+    /// </summary>
+    public interface IBaseTerrainElementEnumerator {
+        
+        /// <summary>
+        /// Gets the current element in the collection.
+        /// </summary>
+        BaseTerrainElement Current {
+            get;
+        }
+        
+        /// <summary>
+        /// Advances the enumerator to the next element of the collection.
+        /// </summary>
+        /// <returns>
+        /// Returns false, if the enumerator is earlier positioned or after the last element.
+        /// </returns>
+        bool MoveNext();
+        
+        /// <summary>
+        /// Sets the enumerator to its initial position, which is earlier the first element in the collection.
+        /// </summary>
+        void Reset();
+    }
+}

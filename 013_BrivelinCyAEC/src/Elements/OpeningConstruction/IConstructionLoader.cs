@@ -1,0 +1,12 @@
+using Brivelin.PrilaZo.IO;
+
+namespace Brivelin.CyAEC.Elements.OpeningConstruction
+{
+  public interface IConstructionLoader : ILoader
+  {
+    /// <summary>
+    /// Returns the construction read from the named file.
+    /// </summary>
+    Construction Load(string fileName);
+  }
+}

@@ -1,0 +1,50 @@
+namespace Brivelin.CyAEC.Elements.Openings
+{
+  /// <summary>
+  /// Default is 0, so an unset representation field reads as Default.
+  /// </summary>
+  public enum OpeningRepresentationType
+  {
+    Default      = 0,
+    ObjectMesh   = 1,
+    ObjectSymbol = 2
+  }
+
+  /// <summary>
+  /// None is 0, so an unset sill field means no sill.
+  /// </summary>
+  public enum SillType
+  {
+    None    = 0,
+    Massive = 1,
+    Profile = 2,
+  }
+
+  /// <summary>
+  /// None is 0, so an unset frame field means no door frame.
+  /// </summary>
+  public enum DoorFrameType
+  {
+    None      = 0,
+    Block     = 1,
+    Enclosing = 2
+  }
+
+  /// <summary>
+  /// None is 0, so an unset rabbet field means no rabbet.
+  /// </summary>
+  public enum RabbetType
+  {
+    None    = 0,
+    Inside  = 1,
+    Outside = 2,
+  }
+  /// <summary>
+  /// Wall is 0, so an unset hole field reads as a wall hole.
+  /// </summary>
+  public enum HoleType
+  {
+    Wall    = 0,   
+    Ceiling = 1
+  }
+}

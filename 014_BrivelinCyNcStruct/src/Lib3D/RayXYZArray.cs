@@ -1,0 +1,75 @@
+using System.Windows.Forms;
+using System.Drawing.Drawing2D;
+using System.Collections;
+
+using Brivelin.CyMath;
+using Brivelin.CyMath.Geo3D;
+
+namespace Brivelin.CyNcStruct.Lib3D
+{
+	public class RayXYZArray
+	{
+		private ArrayList L;
+		public RayXYZArray()
+		{
+			L = new ArrayList();
+		}
+		/// <summary>
+		/// Sorts the rays by the x of their origin
+		/// </summary>
+		/// <param name="raysIN"></param>
+		/// <returns></returns>
+		public static RayXYZArray SortX(RayXYZArray raysIN)
+		{
+			// The result shares the same ray objects as raysIN, and swaps copy values between
+			// them, so sorting also reorders the contents of the input rays; only the list objects
+			// differ.
+			RayXYZArray res = new RayXYZArray();
+			res.AddRange(raysIN);
+			// Shell Sort, from Wikipedia
+			int i, j, k, // loop counters
+				size = raysIN.Rays.Count;
+			for (i = size /2; i > 0; i = i / 2)
+			{
+				for(j = i; j < size; j++)
+				{
+					for(k = j - i; k >= 0 && res.Item(k).Org.x > res.Item(k+i).Org.x; k -= i)
+					{
+						RayXYZ r1 = res.Item(k);
+						RayXYZ r2 = res.Item(k+i);
+						RayXYZ t = new RayXYZ(r1);
+						r1.CopyValuesFrom(r2);
+						r2.CopyValuesFrom(t);
+					}
+				}
+			}
+			return res;
+		}
+		public int Count
+		{
+			get
+			{
+				return L.Count;
+			}
+		}
+		public RayXYZ Item(int i)
+		{
+			return L[i] as RayXYZ;
+		}
+		public void Add(RayXYZ r)
+		{
+			int i = L.Add(r);
+		}
+		public void AddRange(RayXYZArray rays)
+		{
+			L.AddRange(rays.L);
+		}
+		public ArrayList Rays
+		{
+			get
+			{
+				return L;
+			}
+		}
+	}
+}

@@ -1,0 +1,1730 @@
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Windows.Forms;
+using DraraLio.FVM;
+using DraraLio.FVM.Topology;
+using DraraLio.Fem2DHeat.Plot;
+
+
+namespace A
+{
+    /// <summary>
+    /// Finite-volume heat solver on a rectangular grid. Cells are addressed 1-based as (i, j) with
+    /// i along x and j along y, and stored 0-based in grid.bs. Material cells are GX and boundary
+    /// cells are CX. Call the Step00x methods in order before Solve.
+    /// </summary>
+    internal class AX : QX, IFvmHeat2D
+    {
+        private Grid2D grid;
+
+        private List<WX> rowSegments = new List<WX>();
+        private List<WX> columnSegments = new List<WX>();
+
+        internal List<WX> RowSegments
+        {
+            get { return rowSegments; }
+        }
+
+        internal List<WX> ColumnSegments
+        {
+            get { return columnSegments; }
+        }
+
+        /// <summary>
+        /// Returns null for any index outside 1..bt by 1..bu, so neighbour lookups at the grid edge
+        /// give null instead of throwing. Empty grid slots are also null.
+        /// </summary>
+        internal KX GetCell(int i, int j)
+        {
+            if (i < 1)
+            {
+                return null;
+            }
+            if (j < 1)
+            {
+                return null;
+            }
+            if (i > this.grid.bt)
+            {
+                return null;
+            }
+            if (j > this.grid.bu)
+            {
+                return null;
+            }
+            return this.grid.bs[i - 1, j - 1];
+        }
+
+        /// <summary>
+        /// Cell width is the difference of two adjacent division coordinates. Example: br = {0,
+        /// 0.2, 0.5} and AL = 2 give 0.5 - 0.2 = 0.3.
+        /// </summary>
+        internal double GetWidth(KX cell)
+        {
+            return this.grid.br[cell.AL] - this.grid.br[cell.AL - 1];
+        }
+
+        /// <summary>
+        /// Cell height, taken from the y division array the same way as the width.
+        /// </summary>
+        internal double GetHeight(KX cell)
+        {
+            return this.grid.M[cell.HL] - this.grid.M[cell.HL - 1];
+        }
+
+        /// <summary>
+        /// Computes the next temperature bj of every material cell from the current temperatures
+        /// bi, without changing bi. Every cell therefore sees the same old field. Writing bi here
+        /// would mix old and new values within one sweep.
+        /// </summary>
+        private void ExplicitStep(double factor)
+        {
+            foreach (WX row in this.rowSegments)
+            {
+                for (int x = row.L; x <= row.M; x++)
+                {
+                    int y = row.P;
+                    // The four face fluxes are signed as flow in the positive axis direction.
+                    // Inflow is west plus south minus east minus north, as the sum at the end of
+                    // the loop shows.
+                    double westFlux = 0d;
+                    double eastFlux = 0d;
+                    double southFlux = 0d;
+                    double northFlux = 0d;
+                    GX cell = this.GetCell(x, y) as GX;
+                    KX west = this.GetCell(x - 1, y);
+                    KX east = this.GetCell(x + 1, y);
+                    KX south = this.GetCell(x, y - 1);
+                    KX north = this.GetCell(x, y + 1);
+                    // Non-material cells get no update. Only GX carries the half-resistances bm
+                    // and bn used below.
+                    if (cell != null)
+                    {
+                        double width = this.GetWidth(cell);
+                        double height = this.GetHeight(cell);
+
+                        if (west is GX)
+                        {
+                            // Two half-cell resistances in series, times face length, times
+                            // temperature difference. Example: bm 0.1 and 0.3, height 0.5,
+                            // difference 4 give 1/0.4 * 0.5 * 4 = 5.
+                            westFlux = 1d / (cell.bm + ((GX)west).bm) * height * (west.bi - cell.bi);
+                        }
+                        else if (west != null)
+                        {
+                            PX bc = this.GetCellBoundary(west as CX);
+                            // MX.M uses al as a fixed face temperature with only the cell's own
+                            // half resistance. MX.P imposes the flux P directly. MX.T adds a
+                            // surface resistance 1/am in series for convection. Any other kind is
+                            // adiabatic.
+                            if (bc.an == MX.M)
+                            {
+                                westFlux = 1d / cell.bm * height * (bc.al - cell.bi);
+                            }
+                            else if (bc.an == MX.P)
+                            {
+                                // An imposed flux counts as inflow on the west side, so east and
+                                // north negate it below to keep the same inward sign.
+                                westFlux = bc.P * height;
+                            }
+                            else if (bc.an == MX.T)
+                            {
+                                // Convection: surface resistance 1/am in series with the cell half
+                                // resistance bm. Example: am 10, bm 0.1, height 1, al - bi = 20
+                                // give 1/0.2 * 20 = 100.
+                                westFlux = 1d / (1d / bc.am + cell.bm) * height * (bc.al - cell.bi);
+                            }
+                            else
+                            {
+                                westFlux = 0d;
+                            }
+                        }
+
+                        if (east is GX)
+                        {
+                            eastFlux = 1d / (cell.bm + ((GX)east).bm) * height * (cell.bi - east.bi);
+                        }
+                        else if (east != null)
+                        {
+                            PX bc = this.GetCellBoundary(east as CX);
+                            if (bc.an == MX.M)
+                            {
+                                eastFlux = 1d / cell.bm * height * (cell.bi - bc.al);
+                            }
+                            else if (bc.an == MX.P)
+                            {
+                                eastFlux = -bc.P * height;
+                            }
+                            else if (bc.an == MX.T)
+                            {
+                                eastFlux = 1d / (cell.bm + 1d / bc.am) * height * (cell.bi - bc.al);
+                            }
+                            else
+                            {
+                                eastFlux = 0d;
+                            }
+                        }
+
+                        if (south is GX)
+                        {
+                            southFlux = 1d / (cell.bn + ((GX)south).bn) * width * (south.bi - cell.bi);
+                        }
+                        else if (south != null)
+                        {
+                            PX bc = this.GetCellBoundary(south as CX);
+                            if (bc.an == MX.M)
+                            {
+                                southFlux = 1d / cell.bn * width * (bc.al - cell.bi);
+                            }
+                            else if (bc.an == MX.P)
+                            {
+                                southFlux = bc.P * width;
+                            }
+                            else if (bc.an == MX.T)
+                            {
+                                southFlux = 1d / (1d / bc.am + cell.bn) * width * (bc.al - cell.bi);
+                            }
+                            else
+                            {
+                                southFlux = 0d;
+                            }
+                        }
+
+                        if (north is GX)
+                        {
+                            northFlux = 1d / (cell.bn + ((GX)north).bn) * width * (cell.bi - north.bi);
+                        }
+                        else if (north != null)
+                        {
+                            PX bc = this.GetCellBoundary(north as CX);
+                            if (bc.an == MX.M)
+                            {
+                                northFlux = 1d / cell.bn * width * (cell.bi - bc.al);
+                            }
+                            else if (bc.an == MX.P)
+                            {
+                                northFlux = -bc.P * width;
+                            }
+                            else if (bc.an == MX.T)
+                            {
+                                northFlux = 1d / (cell.bn + 1d / bc.am) * width * (cell.bi - bc.al);
+                            }
+                            else
+                            {
+                                northFlux = 0d;
+                            }
+                        }
+
+                        // Net inflow times factor, divided by bl below, gives the temperature
+                        // change. bl acts as the cell's heat capacity. A factor that is too large
+                        // can make the explicit scheme oscillate.
+                        double delta = (westFlux + southFlux - eastFlux - northFlux) * factor;
+                        cell.bj = cell.bi + delta / cell.bl;
+                    }
+                }
+            }
+        }
+
+        /// <summary>
+        /// Runs exactly one explicit step, then copies the new temperatures into bi. Useful for
+        /// watching a transient step by step.
+        /// </summary>
+        internal bool SolveExplicitStep()
+        {
+            for (int step = 0; step < 1; step++)
+            {
+                this.ExplicitStep(1d);
+                foreach (WX row in this.rowSegments)
+                {
+                    for (int x = row.L; x <= row.M; x++)
+                    {
+                        GX cell = this.GetCell(x, row.P) as GX;
+                        if (cell != null)
+                        {
+                            cell.bi = cell.bj;
+                        }
+                    }
+                }
+            }
+            return true;
+        }
+
+        /// <summary>
+        /// Runs a fixed 10001 explicit steps (0..10000 inclusive) with no convergence check, always
+        /// returning true.
+        /// </summary>
+        internal bool SolveExplicit()
+        {
+            // The copy from bj to bi must follow each full ExplicitStep so that all cells advance
+            // from the same time level.
+            for (int step = 0; step <= 10000; step++)
+            {
+                double factor = 1d;
+                this.ExplicitStep(factor);
+                foreach (WX row in this.rowSegments)
+                {
+                    for (int x = row.L; x <= row.M; x++)
+                    {
+                        GX cell = this.GetCell(x, row.P) as GX;
+                        if (cell != null)
+                        {
+                            cell.bi = cell.bj;
+                        }
+                    }
+                }
+            }
+            return true;
+        }
+
+        /// <summary>
+        /// ADI-style iteration through the OX solver: a row sweep, then a column sweep. It stops
+        /// when the largest per-iteration change falls below tolerance or after maxIterations.
+        /// </summary>
+        internal bool SolveAdiWithSolver(double timeStep)
+        {
+            if (this.rowSegments.Count < 4)
+            {
+                foreach (WX row in this.rowSegments)
+                {
+                    this.BuildRowSystem(0d, row);
+                }
+                foreach (WX row in this.rowSegments)
+                {
+                    OX solver = new OX(this.grid.Ni);
+                    int count = row.M - row.L + 1;
+                    if (count >= 3)
+                    {
+                        solver.L(count);
+                        this.FillRowCoefficients(row, 0d, solver.bv.ca, solver.bv.cb, solver.bv.P, solver.bx);
+                        solver.L();
+                    }
+                }
+            }
+
+            // The timeStep argument is overwritten here. The caller's value never takes effect.
+            timeStep = 1e+07;
+            int maxIterations = 1000;
+            double maxDelta = 1e+09;
+            double tolerance = 1e-06;
+            int iteration = 1;
+
+            // bj is seeded from bi before iterating.
+            foreach (WX row in this.rowSegments)
+            {
+                for (int x = row.L; x <= row.M; x++)
+                {
+                    this.GetCell(x, row.P).bj = this.GetCell(x, row.P).bi;
+                }
+            }
+
+            // iteration starts at 1 and is incremented before work, so at most 999 sweeps run.
+            while (maxDelta > tolerance && iteration < maxIterations)
+            {
+                iteration++;
+                OX solver = new OX(this.grid.Ni);
+                foreach (WX row in this.rowSegments)
+                {
+                    int count = row.M - row.L + 1;
+                    if (count >= 3)
+                    {
+                        solver.L(count);
+                        this.FillRowCoefficients(row, timeStep, solver.bv.ca, solver.bv.cb, solver.bv.P, solver.bx);
+                        for (int x = row.L, k = 0; x <= row.M; x++, k++)
+                        {
+                            this.GetCell(x, row.P).bk = solver.bw[k];
+                        }
+                    }
+                }
+
+                // A fresh solver sized by Nj for the column sweep. Rows are sized by Ni.
+                solver = new OX(this.grid.Nj);
+                foreach (WX column in this.columnSegments)
+                {
+                    int count = column.M - column.L + 1;
+                    if (count >= 3)
+                    {
+                        solver.L(count);
+                        this.FillColumnCoefficients(column, timeStep, solver.bv.ca, solver.bv.cb, solver.bv.P, solver.bx);
+                        solver.L();
+                        for (int y = column.L, k = 0; y <= column.M; y++, k++)
+                        {
+                            this.GetCell(column.P, y).bk = solver.bw[k];
+                        }
+                    }
+                }
+
+                // Convergence measure: the largest absolute change of bk against the previous bi
+                // over all cells in row segments.
+                maxDelta = 0d;
+                foreach (WX row in this.rowSegments)
+                {
+                    for (int x = row.L; x <= row.M; x++)
+                    {
+                        KX cell = this.GetCell(x, row.P);
+                        maxDelta = Math.Max(maxDelta, Math.Abs(cell.bk - cell.bi));
+                    }
+                }
+
+                // bi takes the new values only after maxDelta is measured, since the measurement
+                // needs the old bi.
+                foreach (WX row in this.rowSegments)
+                {
+                    for (int x = row.L; x <= row.M; x++)
+                    {
+                        KX cell = this.GetCell(x, row.P);
+                        cell.bi = cell.bk;
+                    }
+                }
+            }
+            return true;
+        }
+
+        /// <summary>
+        /// ADI iteration with the in-place tridiagonal routine NX.L. Each iteration solves every
+        /// row, commits the result to bi, then solves every column. Segments shorter than three
+        /// cells, or with no material cell, are skipped.
+        /// </summary>
+        internal bool SolveAdi(double timeStep)
+        {
+            if (this.rowSegments.Count < 4)
+            {
+                foreach (WX row in this.rowSegments)
+                {
+                    this.BuildRowSystem(0d, row);
+                }
+                foreach (WX row in this.rowSegments)
+                {
+                    OX solver = new OX(this.grid.Ni);
+                    int count = row.M - row.L + 1;
+                    if (count >= 3)
+                    {
+                        solver.L(count);
+                        this.FillRowCoefficients(row, 0d, solver.bv.ca, solver.bv.cb, solver.bv.P, solver.bx);
+                        solver.L();
+                    }
+                }
+            }
+
+            // The timeStep argument is overwritten with 100, which acts as a pseudo time step.
+            // Larger values weaken the pull toward the previous temperatures.
+            timeStep = 100d;
+            int maxIterations = 1000;
+            double maxDelta = 1e+09;
+            double tolerance = 0.0001;
+            int iteration = 1;
+            // Shared work arrays are sized to the larger grid dimension, so every row and column
+            // segment fits.
+            int size = Math.Max(this.grid.Ni, this.grid.Nj);
+            double[] diagonal = new double[size];
+            double[] lower = new double[size];
+            double[] upper = new double[size];
+            double[] south = new double[size];
+            double[] north = new double[size];
+            double[] rhsX = new double[size];
+            double[] rhsY = new double[size];
+            double[] resultX = new double[size];
+            double[] resultY = new double[size];
+
+            foreach (WX row in this.rowSegments)
+            {
+                for (int x = row.L; x <= row.M; x++)
+                {
+                    // bk holds the previous iteration's result and is the reference for maxDelta.
+                    this.GetCell(x, row.P).bk = this.GetCell(x, row.P).bi;
+                }
+            }
+
+            while (maxDelta > tolerance && iteration < maxIterations)
+            {
+                int count = 0;
+                iteration++;
+
+                foreach (WX row in this.rowSegments)
+                {
+                    // The x sweep uses lower and upper as the off-diagonals. The y sweep below
+                    // uses south and north, which FillLineCoefficients fills from the vertical
+                    // neighbours.
+                    if (this.FillLineCoefficients('x', row, timeStep, diagonal, lower, upper, south, north, rhsX, out count))
+                    {
+                        NX.L(count, lower, diagonal, upper, rhsX, resultX);
+                        for (int x = row.L, k = 0; x <= row.M; x++, k++)
+                        {
+                            this.GetCell(x, row.P).bj = resultX[k];
+                        }
+                    }
+                }
+
+                // Row results are committed to bi before the column sweep, so the column
+                // equations' right-hand side uses the row-updated field.
+                foreach (WX row in this.rowSegments)
+                {
+                    for (int x = row.L; x <= row.M; x++)
+                    {
+                        KX cell = this.GetCell(x, row.P);
+                        cell.bi = cell.bj;
+                    }
+                }
+
+                foreach (WX column in this.columnSegments)
+                {
+                    if (this.FillLineCoefficients('y', column, timeStep, diagonal, lower, upper, south, north, rhsY, out count))
+                    {
+                        NX.L(count, south, diagonal, north, rhsY, resultY);
+                        for (int y = column.L, k = 0; y <= column.M; y++, k++)
+                        {
+                            this.GetCell(column.P, y).bj = resultY[k];
+                        }
+                    }
+                }
+
+                // Change is measured across one full row-plus-column iteration, comparing bk with
+                // the new bj.
+                maxDelta = 0d;
+                foreach (WX row in this.rowSegments)
+                {
+                    for (int x = row.L; x <= row.M; x++)
+                    {
+                        KX cell = this.GetCell(x, row.P);
+                        maxDelta = Math.Max(maxDelta, Math.Abs(cell.bk - cell.bj));
+                    }
+                }
+
+                // Commits the iteration and refreshes bk as the next reference.
+                foreach (WX row in this.rowSegments)
+                {
+                    for (int x = row.L; x <= row.M; x++)
+                    {
+                        KX cell = this.GetCell(x, row.P);
+                        cell.bi = cell.bj;
+                        cell.bk = cell.bj;
+                    }
+                }
+            }
+            return true;
+        }
+
+        /// <summary>
+        /// Assembles the x-direction tridiagonal system for one row segment in a local solver and
+        /// solves it. The result is not copied back to any cell. Rows of fewer than three cells are
+        /// skipped.
+        /// </summary>
+        private void BuildRowSystem(double timeStep, WX row)
+        {
+            int count = row.M - row.L + 1;
+            if (count < 3)
+            {
+                return;
+            }
+            using (OX solver = new OX(count))
+            {
+                int x = row.L;
+                int k = 0;
+                while (x <= row.M)
+                {
+                    int y = row.P;
+                    KX cell = this.GetCell(x, y);
+                    KX west = this.GetCell(x - 1, y);
+                    KX east = this.GetCell(x + 1, y);
+                    double width = this.GetWidth(cell);
+                    double height = this.GetHeight(cell);
+                    double diag = 0d;
+                    // Interior material cell: the diagonal is minus the sum of both face
+                    // conductances, plus a transient term bl·w·h/Δt when Δt is not near zero. This
+                    // assumes both x neighbours exist. A null neighbour throws at .bm.
+                    if (cell is GX)
+                    {
+                        double westResistance = cell.bm + west.bm;
+                        double eastResistance = cell.bm + east.bm;
+                        diag -= 1d / westResistance * height;
+                        diag -= 1d / eastResistance * height;
+                        if (timeStep > 1e-10)
+                        {
+                            diag -= cell.bl * width * height / timeStep;
+                        }
+                    }
+                    else if (cell is CX)
+                    {
+                        PX bc = this.GetCellBoundary(cell as CX);
+                        // Fixed-temperature boundary row: diagonal -1 with right-hand side -al, so
+                        // the equation reduces to T = al.
+                        if (bc.an == MX.M)
+                        {
+                            diag = -1d;
+                        }
+                        else
+                        {
+                            // Convective boundary: surface conductance am·h, plus the conductance
+                            // toward the one adjacent material cell, east checked first.
+                            if (bc.am > 1e-08)
+                            {
+                                diag -= bc.am * height;
+                            }
+                            if (east is GX)
+                            {
+                                diag -= 1d / east.bm * height;
+                            }
+                            else if (west is GX)
+                            {
+                                diag -= 1d / west.bm * height;
+                            }
+                        }
+                    }
+                    solver.bv.cb[k] += diag;
+
+                    // The last row of the system has no upper coefficient, and the first has none
+                    // for lower.
+                    if (k < count - 1)
+                    {
+                        double up = 0d;
+                        if (cell is CX)
+                        {
+                            if (this.GetCellBoundary(cell as CX).an == MX.M)
+                            {
+                                up = 0d;
+                            }
+                            else if (east is GX)
+                            {
+                                up = 1d / east.bm * height;
+                            }
+                        }
+                        else
+                        {
+                            up = 1d / (cell.bm + east.bm) * height;
+                        }
+                        solver.bv.P[k] += up;
+                    }
+
+                    if (k > 0)
+                    {
+                        double low = 0d;
+                        if (cell is CX)
+                        {
+                            if (this.GetCellBoundary(cell as CX).an == MX.M)
+                            {
+                                low = 0d;
+                            }
+                            else if (west is GX)
+                            {
+                                low += 1d / west.bm * height;
+                            }
+                        }
+                        else
+                        {
+                            low += 1d / (west.bm + cell.bm) * height;
+                        }
+                        solver.bv.ca[k] += low;
+                    }
+
+                    // Boundary right-hand side is -al·am·h for convection, or -al when am is near
+                    // zero, which covers the fixed-temperature case.
+                    double rhs = 0d;
+                    if (cell is CX)
+                    {
+                        PX bc = this.GetCellBoundary(cell as CX);
+                        if (bc.am > 1e-08)
+                        {
+                            rhs -= bc.al * bc.am * height;
+                        }
+                        else
+                        {
+                            rhs -= bc.al;
+                        }
+                    }
+                    else if (timeStep > 1e-10)
+                    {
+                        rhs += cell.bi * cell.bl * width * height / timeStep;
+                    }
+                    solver.bx[k] = rhs;
+                    x++;
+                    k++;
+                }
+                solver.L();
+            }
+        }
+
+        /// <summary>
+        /// Fills one tridiagonal line, direction 'x' for a row or 'y' for a column, into the
+        /// caller's arrays. Entries beyond count are left as they were. Returns false when the line
+        /// is under three cells or holds no material cell, so boundary-only lines are never solved.
+        /// </summary>
+        private bool FillLineCoefficients(char direction, WX line, double timeStep, double[] diagonal, double[] lower, double[] upper, double[] south, double[] north, double[] rhs, out int count)
+        {
+            int materialCells = 0;
+            count = line.M - line.L + 1;
+            if (count < 3)
+            {
+                return false;
+            }
+            int position = line.L;
+            int k = 0;
+            while (position <= line.M)
+            {
+                int fixedIndex = line.P;
+                KX cell, prev, next, below, above;
+                if (direction == 'x')
+                {
+                    cell = this.GetCell(position, fixedIndex);
+                    prev = this.GetCell(position - 1, fixedIndex);
+                    next = this.GetCell(position + 1, fixedIndex);
+                    below = this.GetCell(position, fixedIndex - 1);
+                    above = this.GetCell(position, fixedIndex + 1);
+                }
+                else if (direction == 'y')
+                {
+                    cell = this.GetCell(fixedIndex, position);
+                    prev = this.GetCell(fixedIndex - 1, position);
+                    next = this.GetCell(fixedIndex + 1, position);
+                    below = this.GetCell(fixedIndex, position - 1);
+                    above = this.GetCell(fixedIndex, position + 1);
+                }
+                else
+                {
+                    // Only 'x' and 'y' are accepted.
+                    throw new Exception(GI.L(5887));
+                }
+
+                double width = this.GetWidth(cell);
+                double height = this.GetHeight(cell);
+                double diag = 0d;
+                if (cell is GX)
+                {
+                    // The x direction uses bm with height as the face length, and y uses bn with
+                    // width.
+                    if (direction == 'x')
+                    {
+                        diag -= 1d / (cell.bm + prev.bm) * height;
+                        diag -= 1d / (cell.bm + next.bm) * height;
+                    }
+                    else
+                    {
+                        diag -= 1d / (cell.bn + below.bn) * width;
+                        diag -= 1d / (cell.bn + above.bn) * width;
+                    }
+                    if (timeStep > 1e-10)
+                    {
+                        diag -= cell.bl * width * height / timeStep;
+                    }
+                    materialCells++;
+                }
+                else if (cell is CX)
+                {
+                    PX bc = this.GetCellBoundary(cell as CX);
+                    if (bc.an == MX.M)
+                    {
+                        diag = -1d;
+                    }
+                    else
+                    {
+                        if (bc.am > 1e-08)
+                        {
+                            diag -= bc.am * height;
+                        }
+                        if (next is GX)
+                        {
+                            diag -= 1d / next.bm * height;
+                        }
+                        else if (prev is GX)
+                        {
+                            diag -= 1d / prev.bm * height;
+                        }
+                    }
+                }
+                // Plain assignment here, unlike the += in FillRowCoefficients. The shared work
+                // arrays are reused across lines, so every slot up to count must be overwritten.
+                diagonal[k] = diag;
+
+                if (k < count - 1)
+                {
+                    double up = 0d;
+                    if (cell is CX)
+                    {
+                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        {
+                            up = 0d;
+                        }
+                        else if (next is GX)
+                        {
+                            up = 1d / next.bm * height;
+                        }
+                    }
+                    else
+                    {
+                        up = 1d / (cell.bm + next.bm) * height;
+                    }
+                    upper[k] = up;
+                }
+                else
+                {
+                    upper[k] = 0d;
+                }
+
+                if (k > 0)
+                {
+                    double low = 0d;
+                    if (cell is CX)
+                    {
+                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        {
+                            low = 0d;
+                        }
+                        else if (prev is GX)
+                        {
+                            low += 1d / prev.bm * height;
+                        }
+                    }
+                    else
+                    {
+                        low += 1d / (prev.bm + cell.bm) * height;
+                    }
+                    lower[k] = low;
+                }
+                else
+                {
+                    lower[k] = 0d;
+                }
+
+                // Vertical couplings are stored in north and south for the y sweep. For x lines
+                // they are filled but not passed to NX.L.
+                if (k < count - 1)
+                {
+                    double toNorth = 0d;
+                    if (cell is CX)
+                    {
+                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        {
+                            toNorth = 0d;
+                        }
+                        else if (above is GX)
+                        {
+                            toNorth = 1d / above.bn * width;
+                        }
+                    }
+                    else if (above != null)
+                    {
+                        toNorth = 1d / (cell.bn + above.bn) * width;
+                    }
+                    north[k] = toNorth;
+                }
+                else
+                {
+                    north[k] = 0d;
+                }
+
+                if (k > 0)
+                {
+                    double toSouth = 0d;
+                    if (cell is CX)
+                    {
+                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        {
+                            toSouth = 0d;
+                        }
+                        else if (below is GX)
+                        {
+                            toSouth += 1d / below.bn * width;
+                        }
+                    }
+                    else if (below != null)
+                    {
+                        toSouth += 1d / (below.bn + cell.bn) * width;
+                    }
+                    south[k] = toSouth;
+                }
+                else
+                {
+                    south[0] = 0d;
+                }
+
+                double right = 0d;
+                if (cell is CX)
+                {
+                    PX bc = this.GetCellBoundary(cell as CX);
+                    if (bc.am > 1e-08)
+                    {
+                        right -= bc.al * bc.am * height;
+                    }
+                    else
+                    {
+                        right -= bc.al;
+                    }
+                }
+                else if (timeStep > 1e-10)
+                {
+                    // The transient source is -bi·bl·w·h/Δt, matching the sign of the negative
+                    // diagonal term.
+                    right += -cell.bi * cell.bl * width * height / timeStep;
+                }
+                rhs[k] = right;
+                position++;
+                k++;
+            }
+            return materialCells > 0;
+        }
+
+        /// <summary>
+        /// Row assembly into externally owned arrays. Diagonal and off-diagonals use +=, so the
+        /// arrays must be zeroed beforehand or values add up across calls. rhs is assigned
+        /// directly.
+        /// </summary>
+        private void FillRowCoefficients(WX row, double timeStep, double[] lower, double[] diagonal, double[] upper, double[] rhs)
+        {
+            int count = row.M - row.L + 1;
+            int x = row.L;
+            int k = 0;
+            while (x <= row.M)
+            {
+                int y = row.P;
+                KX cell = this.GetCell(x, y);
+                KX west = this.GetCell(x - 1, y);
+                KX east = this.GetCell(x + 1, y);
+                double width = this.GetWidth(cell);
+                double height = this.GetHeight(cell);
+                double diag = 0d;
+                if (cell is GX)
+                {
+                    double westResistance = cell.bm + west.bm;
+                    double eastResistance = cell.bm + east.bm;
+                    diag -= 1d / westResistance * height;
+                    diag -= 1d / eastResistance * height;
+                    if (timeStep > 1e-10)
+                    {
+                        diag -= cell.bl * width * height / timeStep;
+                    }
+                }
+                else if (cell is CX)
+                {
+                    PX bc = this.GetCellBoundary(cell as CX);
+                    if (bc.an == MX.M)
+                    {
+                        diag = -1d;
+                    }
+                    else
+                    {
+                        if (bc.am > 1e-08)
+                        {
+                            diag -= bc.am * height;
+                        }
+                        if (east is GX)
+                        {
+                            diag -= 1d / east.bm * height;
+                        }
+                        else if (west is GX)
+                        {
+                            diag -= 1d / west.bm * height;
+                        }
+                    }
+                }
+                diagonal[k] += diag;
+
+                if (k < count - 1)
+                {
+                    double up = 0d;
+                    if (cell is CX)
+                    {
+                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        {
+                            up = 0d;
+                        }
+                        else if (east is GX)
+                        {
+                            up = 1d / east.bm * height;
+                        }
+                    }
+                    else
+                    {
+                        up = 1d / (cell.bm + east.bm) * height;
+                    }
+                    upper[k] += up;
+                }
+
+                if (k > 0)
+                {
+                    double low = 0d;
+                    if (cell is CX)
+                    {
+                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        {
+                            low = 0d;
+                        }
+                        else if (west is GX)
+                        {
+                            low += 1d / west.bm * height;
+                        }
+                    }
+                    else
+                    {
+                        low += 1d / (west.bm + cell.bm) * height;
+                    }
+                    lower[k] += low;
+                }
+
+                double right = 0d;
+                if (cell is CX)
+                {
+                    PX bc = this.GetCellBoundary(cell as CX);
+                    if (bc.am > 1e-08)
+                    {
+                        right -= bc.al * bc.am * height;
+                    }
+                    else
+                    {
+                        right -= bc.al;
+                    }
+                }
+                else if (timeStep > 1e-10)
+                {
+                    right += -cell.bi * cell.bl * width * height / timeStep;
+                }
+                rhs[k] = right;
+                x++;
+                k++;
+            }
+        }
+
+        /// <summary>
+        /// Column counterpart of FillRowCoefficients. It uses bn, width as the face length and
+        /// below/above neighbours. The same += precondition applies.
+        /// </summary>
+        private void FillColumnCoefficients(WX column, double timeStep, double[] lower, double[] diagonal, double[] upper, double[] rhs)
+        {
+            int count = column.M - column.L + 1;
+            int y = column.L;
+            int k = 0;
+            while (y <= column.M)
+            {
+                int x = column.P;
+                KX cell = this.GetCell(x, y);
+                KX below = this.GetCell(x, y - 1);
+                KX above = this.GetCell(x, y + 1);
+                double width = this.GetWidth(cell);
+                double height = this.GetHeight(cell);
+                double diag = 0d;
+                if (cell is GX)
+                {
+                    double belowResistance = cell.bn + below.bn;
+                    double aboveResistance = cell.bn + above.bn;
+                    diag -= 1d / belowResistance * width;
+                    diag -= 1d / aboveResistance * width;
+                    if (timeStep > 1e-10)
+                    {
+                        diag -= cell.bl * width * height / timeStep;
+                    }
+                }
+                else if (cell is CX)
+                {
+                    PX bc = this.GetCellBoundary(cell as CX);
+                    if (bc.an == MX.M)
+                    {
+                        diag = -1d;
+                    }
+                    else
+                    {
+                        if (bc.am > 1e-08)
+                        {
+                            diag -= bc.am * width;
+                        }
+                        if (below is GX)
+                        {
+                            diag -= 1d / below.bn * width;
+                        }
+                        else if (above is GX)
+                        {
+                            diag -= 1d / above.bn * width;
+                        }
+                    }
+                }
+                diagonal[k] += diag;
+
+                if (k < count - 1)
+                {
+                    double up = 0d;
+                    if (cell is CX)
+                    {
+                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        {
+                            up = 0d;
+                        }
+                        else if (above is GX)
+                        {
+                            up = 1d / above.bn * width;
+                        }
+                    }
+                    else
+                    {
+                        up = 1d / (cell.bn + above.bn) * width;
+                    }
+                    upper[k] += up;
+                }
+
+                if (k > 0)
+                {
+                    double low = 0d;
+                    if (cell is CX)
+                    {
+                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        {
+                            low = 0d;
+                        }
+                        else if (below is GX)
+                        {
+                            low += 1d / below.bn * width;
+                        }
+                    }
+                    else
+                    {
+                        low += 1d / (below.bn + cell.bn) * width;
+                    }
+                    lower[k] += low;
+                }
+
+                double right = 0d;
+                if (cell is CX)
+                {
+                    PX bc = this.GetCellBoundary(cell as CX);
+                    if (bc.am > 1e-08)
+                    {
+                        right -= bc.al * bc.am * width;
+                    }
+                    else
+                    {
+                        right -= bc.al;
+                    }
+                }
+                else if (timeStep > 1e-10)
+                {
+                    right += -cell.bi * cell.bl * width * height / timeStep;
+                }
+                rhs[k] = right;
+                y++;
+                k++;
+            }
+        }
+
+        /// <summary>
+        /// Factory returning the solver through its public interface.
+        /// </summary>
+        public static IFvmHeat2D Create()
+        {
+            return new AX();
+        }
+
+        /// <summary>
+        /// Returns the new count, which is the 1-based material id that cells pass as matID.
+        /// </summary>
+        public int Step001_AddMaterial(IFvmMaterial mat)
+        {
+            this.Materials.Add(mat as UX);
+            return this.Materials.Count;
+        }
+
+        /// <summary>
+        /// Replaces the whole grid, and with it every cell set before.
+        /// </summary>
+        public void Step002_SetGrid(double[] gridXDistances, double[] gridYDistances)
+        {
+            this.grid = new Grid2D(gridXDistances, gridYDistances);
+        }
+
+        /// <summary>
+        /// Overwrites any cell already at (i, j). i and j are 1-based.
+        /// </summary>
+        public void Step003_SetCell(int i, int j, int matID)
+        {
+            this.grid.bs[i - 1, j - 1] = new GX(i, j, matID);
+        }
+
+        /// <summary>
+        /// bq carries the start temperature.
+        /// </summary>
+        public void Step003_SetCell(int i, int j, int matID, double startTemperature)
+        {
+            GX cell = new GX(i, j, matID);
+            cell.bq = startTemperature;
+            this.grid.bs[i - 1, j - 1] = cell;
+        }
+
+        /// <summary>
+        /// Returns the 1-based boundary id for Step005. Kinds other than MX.P and MX.L widen the
+        /// temperature range ax..ay, and az is its span.
+        /// </summary>
+        public int Step004_AddBoundary(IFvmBoundary boun)
+        {
+            PX b = boun as PX;
+            b.b_ = this;
+            if (b.an != MX.P && b.an != MX.L)
+            {
+                this.ax = Math.Min(this.ax, b.al);
+                this.ay = Math.Max(this.ay, b.al);
+                this.az = this.ay - this.ax;
+            }
+            this.Boundaries.Add(b);
+            return this.Boundaries.Count;
+        }
+
+        /// <summary>
+        /// Never overwrites an existing cell, so material cells take precedence over boundary cells
+        /// whatever the call order.
+        /// </summary>
+        public void Step005_SetBoundaryCell(int i, int j, int boundId)
+        {
+            if (this.grid.bs[i - 1, j - 1] != null)
+            {
+                return;
+            }
+            this.grid.bs[i - 1, j - 1] = new CX(i, j, boundId);
+        }
+
+        /// <summary>
+        /// Collects every non-empty slot of the first Ni-1 by Nj-1 entries of grid.bs.
+        /// </summary>
+        public List<IFvmEle> CreateEleTable()
+        {
+            List<IFvmEle> list = new List<IFvmEle>();
+            int count1 = this.grid.Ni - 1;
+            int count2 = this.grid.Nj - 1;
+            for (int index = 0; index < count1; ++index)
+            {
+                for (int j = 0; j < count2; ++j)
+                {
+                    if (this.grid.bs[index, j] != null)
+                        list.Add((IFvmEle)this.grid.bs[index, j]);
+                }
+            }
+            return list;
+        }
+
+        public IFvmMaterial GetMaterial(IFvmEle ele)
+        {
+            // Assumes ele is a GX. A CX would throw an invalid cast.
+            return this.Materials[((GX)ele).AL - 1];
+        }
+
+        public IFvmBoundary GetBoundary(IFvmEle ele)
+        {
+            if (ele == null)
+            {
+                return null;
+            }
+            return this.Boundaries[((CX)ele).AL - 1];
+        }
+
+        /// <summary>
+        /// For both ends of every column and row segment, pairs the edge cell cx with its inner
+        /// neighbour ix. When the end cell is not a boundary cell, the cell just outside is used,
+        /// or a new KX is created if that slot is empty. Rebuilds the segments first.
+        /// </summary>
+        public List<IFvmBCCellPair> GetBoundaryCells()
+        {
+            List<IFvmBCCellPair> pairs = new List<IFvmBCCellPair>();
+            this.PartitioningIntoCells();
+
+            KX cx = null;
+            KX ix = null;
+
+
+            foreach (WX cell in this.columnSegments)
+            {
+                if (this.GetCell(cell.P, cell.L) is CX)
+                {
+                    cx = this.GetCell(cell.P, cell.L);
+                    ix = this.GetCell(cell.P, cell.L + 1);
+                }
+                else
+                {
+                    int y = cell.L - 1;
+                    int x = cell.P;
+                    // Index 0 passes this check, and GetCell then returns null for it, so a fresh
+                    // KX is created at the grid edge.
+                    if (x < 0 || y < 0 || (x > this.grid.bt || y > this.grid.bu))
+                        throw new Exception(GI.L(5964) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
+                    KX outer = this.GetCell(x, y);
+                    ix = this.GetCell(x, cell.L);
+                    if (outer == null)
+                        cx = new KX(x, y);
+                    else
+                        cx = outer;
+                }
+
+                // A segment with T below 2 gets no inner neighbour.
+                if (cell.T < 2)
+                {
+                    ix = null;
+                }
+                pairs.Add(new YX(ix, cx));
+            }
+
+            foreach (WX cell in this.columnSegments)
+            {
+                if (this.GetCell(cell.P, cell.M) is CX)
+                {
+                    cx = this.GetCell(cell.P, cell.M);
+                    ix = this.GetCell(cell.P, cell.M - 1);
+                }
+                else
+                {
+                    int y = cell.M + 1;
+                    int x = cell.P;
+                    if (x < 0 || y < 0 || (x > this.grid.bt || y > this.grid.bu))
+                        throw new Exception(GI.L(6015) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
+                    KX outer = this.GetCell(x, y);
+                    ix = this.GetCell(x, cell.M);
+                    if (outer == null)
+                        cx = new KX(x, y);
+                    else
+                        cx = outer;
+                }
+
+                if (cell.T < 2)
+                {
+                    ix = null;
+                }
+                pairs.Add(new YX(ix, cx));
+            }
+
+            foreach (WX cell in this.rowSegments)
+            {
+                if (this.GetCell(cell.L, cell.P) is CX)
+                {
+                    cx = this.GetCell(cell.L, cell.P);
+                    ix = this.GetCell(cell.L + 1, cell.P);
+                }
+                else
+                {
+                    int x = cell.L - 1;
+                    int y = cell.P;
+                    if (x < 0 || y < 0 || (x > this.grid.bt || y > this.grid.bu))
+                        throw new Exception(GI.L(6054) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
+                    KX outer = this.GetCell(x, y);
+                    ix = this.GetCell(cell.L, y);
+                    if (outer == null)
+                        cx = new KX(x, y);
+                    else
+                        cx = outer;
+                }
+
+                if (cell.T < 2)
+                {
+                    ix = null;
+                }
+                pairs.Add(new YX(ix, cx));
+            }
+            foreach (WX cell in this.rowSegments)
+            {
+                if (this.GetCell(cell.M, cell.P) is CX)
+                {
+                    cx = this.GetCell(cell.M, cell.P);
+                    ix = this.GetCell(cell.M - 1, cell.P);
+                }
+                else
+                {
+                    int x = cell.M + 1;
+                    int y = cell.P;
+                    if (x < 0 || y < 0 || (x > this.grid.bt || y > this.grid.bu))
+                        throw new Exception(GI.L(6095) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
+                    KX outer = this.GetCell(x, y);
+                    ix = this.GetCell(cell.M, y);
+                    if (outer == null)
+                        cx = new KX(x, y);
+                    else
+                        cx = outer;
+                }
+
+                if (cell.T < 2)
+                {
+                    ix = null;
+                }
+                pairs.Add(new YX(ix, cx));
+            }
+
+            return pairs;
+        }
+
+        /// <summary>
+        /// Splits the grid into maximal runs of consecutive non-null cells. Rows are scanned along
+        /// x, with P set to the row j. Columns are scanned along y, with P set to the column i. A
+        /// gap ends the current run. A run reaching the grid edge is added after the loop.
+        /// </summary>
+        private void PartitioningIntoCells()
+        {
+            this.rowSegments.Clear();
+            this.columnSegments.Clear();
+            for (int i = 1; i <= this.LineCount; i++)
+            {
+                WX cell = new WX();
+                for (int j = 1; j <= this.GridCount; j++)
+                {
+                    if (this.GetCell(j, i) != null)
+                    {
+                        // A fresh WX is taken to have L below zero, which marks it as not yet
+                        // started.
+                        if (cell.L < 0)
+                        {
+                            cell.L = j;
+                        }
+                        cell.M = j;
+                        continue;
+                    }
+                    if (cell.L >= 0)
+                    {
+                        cell.P = i;
+                        this.rowSegments.Add(cell);
+                        cell = new WX();
+                    }
+                }
+                if (cell.L >= 0)
+                {
+                    cell.P = i;
+                    this.rowSegments.Add(cell);
+                }
+            }
+
+            for (int j = 1; j <= this.GridCount; j++)
+            {
+                WX cell = new WX();
+                for (int i = 1; i <= this.LineCount; i++)
+                {
+                    if (this.GetCell(j, i) != null)
+                    {
+                        if (cell.L < 0)
+                        {
+                            cell.L = i;
+                        }
+                        cell.M = i;
+                    }
+                    else
+                    {
+                        if (cell.L >= 0)
+                        {
+                            cell.P = j;
+                            this.columnSegments.Add(cell);
+                            cell = new WX();
+                        }
+                    }
+                }
+                if (cell.L >= 0)
+                {
+                    cell.P = j;
+                    this.columnSegments.Add(cell);
+                }
+            }
+        }
+
+        /// <summary>
+        /// Lets each existing cell set up its topology against this solver.
+        /// </summary>
+        private void GenTopNodes()
+        {
+            int i;
+            int j;
+
+            int cntX2 = this.grid.Ni - 1;
+            int cntY2 = this.grid.Nj - 1;
+            for (i = 0; i < cntX2; i++)
+            {
+                for (j = 0; j < cntY2; j++)
+                {
+                    KX node = this.grid.bs[i, j];
+                    if (node != null)
+                    {
+                        node.TL(this);
+                    }
+                }
+            }
+        }
+
+
+        public bool WriteToFile(string name)
+        {
+            HX obj = new HX(this);
+            return obj.L(name);
+        }
+
+
+        internal UX GetCellMaterial(GX cell)
+        {
+            if (cell == null)
+            {
+                return null;
+            }
+
+            return this.Materials[cell.AL - 1];
+        }
+
+        private PX GetCellBoundary(CX cell)
+        {
+            if (cell == null)
+            {
+                return null;
+            }
+            return this.Boundaries[cell.AL - 1];
+        }
+
+        public Grid2D Grid
+        {
+            set
+            {
+                this.grid = value;
+            }
+            get
+            {
+                return this.grid;
+            }
+        }
+
+        /// <summary>
+        /// Number of cells along x: one fewer than the division coordinates.
+        /// </summary>
+        public int GridCount
+        {
+            get
+            {
+                return this.grid.br.Length - 1;
+            }
+        }
+
+        public int LineCount
+        {
+            get
+            {
+                return this.grid.M.Length - 1;
+            }
+        }
+
+        /// <summary>
+        /// Returns the last x and y division coordinates. Empty is returned when either is near
+        /// zero or on any exception.
+        /// </summary>
+        public PointF GetSize()
+        {
+            try
+            {
+                Grid2D currentGrid = this.grid;
+                if (currentGrid == null)
+                {
+                    return PointF.Empty;
+                }
+                float x = (float)this.grid.DivisonDistancesX[currentGrid.DivisonDistancesX.Length - 1];
+                float y = (float)this.grid.DivisonDistancesY[currentGrid.DivisonDistancesY.Length - 1];
+                if (Math.Abs(x) < 0.0001f)
+                {
+                    return PointF.Empty;
+                }
+                if (Math.Abs(y) < 0.0001f)
+                {
+                    return PointF.Empty;
+                }
+                return new PointF(x, y);
+            }
+            catch
+            {
+                return PointF.Empty;
+            }
+        }
+
+        public RectangleF GetBox()
+        {
+            try
+            {
+                Grid2D currentGrid = this.grid;
+                if (currentGrid == null)
+                {
+                    return RectangleF.Empty;
+                }
+                float x0 = (float)this.grid.DivisonDistancesX[0];
+                float y0 = (float)this.grid.DivisonDistancesY[0];
+                float x = (float)this.grid.DivisonDistancesX[currentGrid.DivisonDistancesX.Length - 1];
+                float y = (float)this.grid.DivisonDistancesY[currentGrid.DivisonDistancesY.Length - 1];
+                if (Math.Abs(x) < 0.0001f)
+                {
+                    return RectangleF.Empty;
+                }
+                if (Math.Abs(y) < 0.0001f)
+                {
+                    return RectangleF.Empty;
+                }
+                // The width and height passed are the far coordinates, not far minus near, so this
+                // only matches the extent when x0 and y0 are zero.
+                return new RectangleF(x0, y0, x, y);
+            }
+            catch
+            {
+                return RectangleF.Empty;
+            }
+        }
+
+        /// <summary>
+        /// Rebuilds segments and topology before solving. Any exception becomes false. TX.H and
+        /// unlisted types return false without solving. TX.T runs SolveAdi.
+        /// </summary>
+        public bool Solve(eIFvmHeat2DSolveType type)
+        {
+            bool result = false;
+
+            try
+            {
+                this.PartitioningIntoCells();
+                this.GenTopNodes();
+                switch ((TX)type)
+                {
+                    case TX.M:
+                        result = this.SolveExplicit();
+                        break;
+                    case TX.P:
+                        result = this.SolveExplicitStep();
+                        break;
+                    case TX.T:
+                        result = this.SolveAdi(0d);
+                        break;
+                    case TX.H:
+                        break;
+                }
+                return result;
+            }
+            catch (Exception)
+            {
+                return false;
+            }
+        }
+
+        public PlotElementList GetSolutionToDraw(float isoThermDistance, float[] fixTemperatures)
+        {
+            PlotElementList listElements = null;
+            // Isotherms are added only for a spacing above 0.001. The result of CalcIsoThermes is
+            // not used.
+            if (isoThermDistance > 0.001f)
+            {
+                listElements = this.CreateListElementOneMaterial();
+                if (listElements != null && isoThermDistance > 0.001f)
+                {
+                    bool isThermes = listElements.CalcIsoThermes(isoThermDistance, fixTemperatures);
+                }
+            }
+            else
+            {
+                listElements = this.CreateListElementOneMaterial();
+            }
+            return listElements;
+        }
+
+        #region misc private
+
+        /// <summary>
+        /// Builds one rectangle per cell, coloured by material or boundary and carrying the
+        /// temperature at all four corners. On error it stores the exception in ba and returns an
+        /// empty list.
+        /// </summary>
+        private PlotElementList CreateListElementOneMaterial()
+        {
+            try
+            {
+                this.ba = null;
+                //********CREATE ARRAYS OF ELEMENTS: ONE MATERIAL ELEMENTS AND BOUNDARY ELEMENTS**************
+                PlotList<PlotElementBase> listElements = new PlotList<PlotElementBase>();
+                PlotList<PlotElementBase> bcElements = new PlotList<PlotElementBase>();
+                //=========================================================================
+                
+                int colorType = 0;                            
+                this.PartitioningIntoCells();
+                
+                float minT = 0;
+                float maxT = 0;
+                if (this.rowSegments.Count > 0)
+                {
+                    // Starts min and max from the first cell so the range does not wrongly include
+                    // 0.
+                    minT = maxT = (float)this.GetCell(this.rowSegments[0].L, this.rowSegments[0].P).bi;
+                    foreach (WX node in this.rowSegments)
+                    {
+                        for (int i = node.L; i <= node.M; i++)
+                        {
+                            int j = node.P;
+                            KX cell = this.GetCell(i, j);
+                            if (cell != null)
+                            {
+                                minT = Math.Min(minT, (float)cell.bi);
+                                maxT = Math.Max(maxT, (float)cell.bi);
+                            }
+                        }
+                    }
+                }
+                float deltaT = maxT - minT;
+                float scaleT = 1;
+                // Maps the temperature range onto 0..1000. Example: 20..70 gives scaleT = 20. A
+                // flat field keeps scale 1.
+                if (Math.Abs(deltaT) > 0.000001)
+                {
+                    scaleT = 1000 / deltaT;
+                }
+                
+                // The extents start at 0, so the minimum never exceeds 0 and sizeX is measured
+                // from the origin at least.
+                float minX = 0;
+                float minY = 0;
+                float maxX = 0;
+                float maxY = 0;
+                PointF p1 = new PointF();
+                PointF p4 = new PointF();
+
+                if (this.rowSegments.Count > 0)
+                {
+                    foreach (WX node in this.rowSegments)
+                    {
+                        for (int i = node.L; i <= node.M; i++)
+                        {
+                            int j = node.P;
+                            KX cell = this.GetCell(i, j);
+                            if (cell != null)
+                            {
+                                bool b = cell.GetPlotCoords(this, ref p1, ref p4);
+                                PlotRectangleElement eleRect = new PlotRectangleElement(
+                                    new HeatNode(p1.X, p1.Y, (float)cell.bi),
+                                    new HeatNode(p4.X, p1.Y, (float)cell.bi),
+                                    new HeatNode(p4.X, p4.Y, (float)cell.bi),
+                                    new HeatNode(p1.X, p4.Y, (float)cell.bi));
+                                UX matOpt = this.GetCellMaterial(cell as GX);
+                                if (matOpt != null)
+                                {
+                                    eleRect.colorArgb = matOpt.FillColor.ToArgb();
+                                }
+                                // A boundary colour would replace a material colour. A cell is one
+                                // kind or the other, so only one applies.
+                                PX bondOpt = this.GetCellBoundary(cell as CX);
+                                if (bondOpt != null)
+                                {
+                                    eleRect.colorArgb = bondOpt.FillColor.ToArgb();
+                                }
+                                listElements.Add(eleRect);
+                                minX = Math.Min(minX, p1.X);
+                                maxX = Math.Max(maxX, p4.X);
+                                minY = Math.Min(minY, p1.Y);
+                                maxY = Math.Max(maxY, p4.Y);
+                            }
+                        }
+                    }
+                }
+
+                //***********************EXIT RESULT************************
+                PlotElementList resultElement = new PlotElementList(listElements);
+                resultElement.AddRangeBC(bcElements);
+                resultElement.fillColorType = colorType;
+                resultElement.scaleT = scaleT;
+                resultElement.minT = minT;
+                resultElement.maxT = maxT;
+                resultElement.sizeX = maxX - minX;
+                resultElement.sizeY = maxY - minY;
+                resultElement.minX = minX;
+                resultElement.minY = minY;
+                return resultElement;
+                //*********************************************************
+            }
+            catch (Exception e)
+            {
+                this.ba = e;
+
+                return new PlotElementList(new PlotList<PlotElementBase>());
+            }
+        }
+        #endregion misc
+    }
+}

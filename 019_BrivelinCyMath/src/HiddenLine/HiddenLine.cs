@@ -1,0 +1,1483 @@
+using System;
+using System.Collections;
+using Brivelin.CyMath.Collections;
+using Brivelin.CyMath.HiddenLine.Tools;
+using Brivelin.PrilaZo;
+using A;
+using K;
+
+namespace Brivelin.CyMath.HiddenLine
+{
+	public class HiddenLine
+	{
+		internal enum IntersectionKind
+		{
+			None = 0,
+			AtStart = 1,
+			AtEnd = 2,
+			Inside = 3
+		}
+
+		public delegate void OnCreatePolyLinesDelegate(HiddenLine sender, IVisSeg seg);
+
+		public delegate Poly2List OnGetPolyLinesFromTagDelegate(HiddenLine sender, object tag);
+
+		internal const int at = 1;
+
+		internal const int au = 2;
+
+		internal const int av = 4;
+
+		internal const int aw = 4;
+
+		internal const int az = 8;
+
+		internal const int ba = 16;
+
+		internal const int bb = 10;
+
+		private const double BaseTolerance = 0.0001;
+
+		private const double BaseUpperLimit = 0.9999;
+
+		private const double BaseEpsilon = 1E-08;
+
+		private const double BaseDepthTolerance = 0.01;
+
+		private int vertexCount;
+
+		private ZU activeFaces;
+
+		private ZU newFaces;
+
+		private int newFaceCount;
+
+		private int activeFaceCount;
+
+		private NQ activeSegments;
+
+		private NQ newSegments;
+
+		private int newSegmentCount;
+
+		private int activeSegmentCount;
+
+		private int[] edgeMasks = new int[4];
+
+		internal DoubleList bh = new DoubleList(10);
+
+		internal DoubleList bi = new DoubleList(10);
+
+		internal DoubleList bj = new DoubleList(10);
+
+		internal FQ bk = new FQ(10);
+
+		internal Vector3List bl = new Vector3List(10);
+
+		internal MU bm = new MU(10);
+
+		internal double br;
+
+		internal double bs;
+
+		internal double bt;
+
+		internal double bu;
+
+		internal Vector3 bv = new Vector3();
+
+		private OnCreatePolyLinesDelegate createPolyLinesHandler;
+
+		private OnGetPolyLinesFromTagDelegate getPolyLinesFromTagHandler;
+
+		public event OnCreatePolyLinesDelegate onCreatePolyLines
+		{
+			// Lock-free add. The loop retries the combine until no other thread has changed the
+			// handler in between.
+			add
+			{
+				OnCreatePolyLinesDelegate onCreatePolyLinesDelegate = createPolyLinesHandler;
+				OnCreatePolyLinesDelegate onCreatePolyLinesDelegate2;
+				do
+				{
+					onCreatePolyLinesDelegate2 = onCreatePolyLinesDelegate;
+					OnCreatePolyLinesDelegate value2 = (OnCreatePolyLinesDelegate)Delegate.Combine(onCreatePolyLinesDelegate2, value);
+					onCreatePolyLinesDelegate = System.Threading.Interlocked.CompareExchange(ref createPolyLinesHandler, value2, onCreatePolyLinesDelegate2);
+				}
+				while (onCreatePolyLinesDelegate != onCreatePolyLinesDelegate2);
+			}
+			remove
+			{
+				OnCreatePolyLinesDelegate onCreatePolyLinesDelegate = createPolyLinesHandler;
+				OnCreatePolyLinesDelegate onCreatePolyLinesDelegate2;
+				do
+				{
+					onCreatePolyLinesDelegate2 = onCreatePolyLinesDelegate;
+					OnCreatePolyLinesDelegate value2 = (OnCreatePolyLinesDelegate)Delegate.Remove(onCreatePolyLinesDelegate2, value);
+					onCreatePolyLinesDelegate = System.Threading.Interlocked.CompareExchange(ref createPolyLinesHandler, value2, onCreatePolyLinesDelegate2);
+				}
+				while (onCreatePolyLinesDelegate != onCreatePolyLinesDelegate2);
+			}
+		}
+
+		public event OnGetPolyLinesFromTagDelegate onGetPolyLinesFromTag
+		{
+			add
+			{
+				OnGetPolyLinesFromTagDelegate onGetPolyLinesFromTagDelegate = getPolyLinesFromTagHandler;
+				OnGetPolyLinesFromTagDelegate onGetPolyLinesFromTagDelegate2;
+				do
+				{
+					onGetPolyLinesFromTagDelegate2 = onGetPolyLinesFromTagDelegate;
+					OnGetPolyLinesFromTagDelegate value2 = (OnGetPolyLinesFromTagDelegate)Delegate.Combine(onGetPolyLinesFromTagDelegate2, value);
+					onGetPolyLinesFromTagDelegate = System.Threading.Interlocked.CompareExchange(ref getPolyLinesFromTagHandler, value2, onGetPolyLinesFromTagDelegate2);
+				}
+				while (onGetPolyLinesFromTagDelegate != onGetPolyLinesFromTagDelegate2);
+			}
+			remove
+			{
+				OnGetPolyLinesFromTagDelegate onGetPolyLinesFromTagDelegate = getPolyLinesFromTagHandler;
+				OnGetPolyLinesFromTagDelegate onGetPolyLinesFromTagDelegate2;
+				do
+				{
+					onGetPolyLinesFromTagDelegate2 = onGetPolyLinesFromTagDelegate;
+					OnGetPolyLinesFromTagDelegate value2 = (OnGetPolyLinesFromTagDelegate)Delegate.Remove(onGetPolyLinesFromTagDelegate2, value);
+					onGetPolyLinesFromTagDelegate = System.Threading.Interlocked.CompareExchange(ref getPolyLinesFromTagHandler, value2, onGetPolyLinesFromTagDelegate2);
+				}
+				while (onGetPolyLinesFromTagDelegate != onGetPolyLinesFromTagDelegate2);
+			}
+		}
+
+		/// <summary>
+		/// All four tolerances scale with the unit. Example for mm: br is 1e-7 and bu is 1e-5.
+		/// </summary>
+		public HiddenLine(eUnitOfMeasurement unit)
+		{
+			edgeMasks[0] = 1;
+			edgeMasks[1] = 2;
+			edgeMasks[2] = 4;
+			edgeMasks[3] = 8;
+			double scale;
+			switch (unit)
+			{
+			case eUnitOfMeasurement.mm:
+				scale = 0.001;
+				break;
+			case eUnitOfMeasurement.cm:
+				scale = 1.0;
+				break;
+			case eUnitOfMeasurement.m:
+				scale = 0.01;
+				break;
+			default:
+				scale = 1.0;
+				break;
+			}
+			br = 0.0001 * scale;
+			bs = 0.9999 * scale;
+			bt = 1E-08 * scale;
+			bu = 0.01 * scale;
+		}
+
+		/// <summary>
+		/// Shell-sorts one coordinate axis and snaps values that lie within br of the first value
+		/// of their run to that value. It then shifts the list so the smallest value becomes 0 and
+		/// reports that smallest value through origin. indexMap maps each original index to the
+		/// sorted position of its run's first value. Example with br 1e-4: 7, 5, 5.00005 sort to 5,
+		/// 5.00005, 7, snap to 5, 5, 7 and shift to 0, 0, 2 with origin 5. The map is 0→2, 1→0,
+		/// 2→0. With count 0, items[0] throws and the method returns false.
+		/// </summary>
+		private bool SortCoordinates(int count, DoubleList values, int[] indexMap, ref double origin)
+		{
+			try
+			{
+				int gap = 0;
+				int j = 0;
+				int i = 0;
+				XQ swap = new XQ(0, 0.0);
+				XQ[] items = new XQ[count];
+				for (i = 0; i < count; i++)
+				{
+					items[i] = new XQ(i, values[i]);
+				}
+				for (gap = count / 2; gap > 0; gap /= 2)
+				{
+					for (i = gap; i < count; i++)
+					{
+						for (j = i - gap; j >= 0 && items[j].cf > items[j + gap].cf; j -= gap)
+						{
+							swap = items[j];
+							items[j] = items[j + gap];
+							items[j + gap] = swap;
+						}
+					}
+				}
+				double current = items[0].cf;
+				j = 0;
+				for (i = 0; i < count; i++)
+				{
+					// Runs are measured from the run's first value, not from the neighbouring
+					// value, so a chain of small steps cannot drift past br.
+					if (Math.Abs(current - items[i].cf) > br)
+					{
+						current = items[i].cf;
+						j = i;
+					}
+					values[i] = current;
+					indexMap[items[i].L] = j;
+				}
+				current = (origin = values[0]);
+				for (i = 0; i < count; i++)
+				{
+					values[i] -= current;
+				}
+				return true;
+			}
+			catch (Exception exception)
+			{
+				Logging.Log(this, QW.L(3022), exception.Message, LoggingType.Error);
+				return false;
+			}
+		}
+
+		/// <summary>
+		/// The first pass points every face corner at its merged sorted slot and marks that slot as
+		/// used. The second pass renumbers the used slots densely and rewrites the corners again.
+		/// Example: used slots 0, 2 and 5 become 0, 1 and 2, and values keeps only those three
+		/// entries.
+		/// </summary>
+		private bool RemapCoordinates(YQ axis, int[] indexMap, ref DoubleList values)
+		{
+			try
+			{
+				int i = 0;
+				int j = 0;
+				int faceCount = bk.Count;
+				int count = vertexCount;
+				int[] used = new int[count];
+				for (i = 0; i < count; i++)
+				{
+					used[i] = 0;
+				}
+				switch (axis)
+				{
+				case YQ.L:
+					for (i = 0; i < faceCount; i++)
+					{
+						SQ face = bk[i];
+						for (j = 0; j < face.cl.Length; j++)
+						{
+							face.cl[j].cu = indexMap[face.cl[j].cu];
+							used[face.cl[j].cu] = 1;
+						}
+					}
+					break;
+				case YQ.M:
+					for (i = 0; i < faceCount; i++)
+					{
+						SQ face = bk[i];
+						for (j = 0; j < face.cl.Length; j++)
+						{
+							face.cl[j].M = indexMap[face.cl[j].M];
+							used[face.cl[j].M] = 1;
+						}
+					}
+					break;
+				case YQ.P:
+					for (i = 0; i < faceCount; i++)
+					{
+						SQ face = bk[i];
+						for (j = 0; j < face.cl.Length; j++)
+						{
+							face.cl[j].P = indexMap[face.cl[j].P];
+							used[face.cl[j].P] = 1;
+						}
+					}
+					break;
+				}
+				DoubleList compacted = new DoubleList(10);
+				for (i = 0; i < count; i++)
+				{
+					if (used[i] == 1)
+					{
+						used[i] = compacted.Count;
+						compacted.Add(values[i]);
+					}
+				}
+				switch (axis)
+				{
+				case YQ.L:
+					for (i = 0; i < faceCount; i++)
+					{
+						SQ face = bk[i];
+						for (j = 0; j < face.cl.Length; j++)
+						{
+							face.cl[j].cu = used[face.cl[j].cu];
+						}
+					}
+					break;
+				case YQ.M:
+					for (i = 0; i < faceCount; i++)
+					{
+						SQ face = bk[i];
+						for (j = 0; j < face.cl.Length; j++)
+						{
+							face.cl[j].M = used[face.cl[j].M];
+						}
+					}
+					break;
+				case YQ.P:
+					for (i = 0; i < faceCount; i++)
+					{
+						SQ face = bk[i];
+						for (j = 0; j < face.cl.Length; j++)
+						{
+							face.cl[j].P = used[face.cl[j].P];
+						}
+					}
+					break;
+				}
+				values = compacted;
+				return true;
+			}
+			catch (Exception exception)
+			{
+				Logging.Log(this, QW.L(3051), exception.Message, LoggingType.Error);
+				return false;
+			}
+		}
+
+		/// <summary>
+		/// Rotates each face so its first corner has the smallest x, with ties broken by smallest
+		/// y. Edge i runs from corner i to corner i+1, so the edge bits rotate with the corners and
+		/// bit 0x10 is kept. Example with start 1 on a triangle: new edge 0 is old edge 1, and new
+		/// edge 2 is old edge 0. The corners buffer holds at most four corners.
+		/// </summary>
+		private void NormalizeFaceStartByX()
+		{
+			try
+			{
+				int i = 0;
+				int start = 0;
+				int flags = 0;
+				int faceIndex = 0;
+				LU[] corners = new LU[4];
+				LU lowest = new LU(0);
+				for (faceIndex = 0; faceIndex < bk.Count; faceIndex++)
+				{
+					SQ face = bk[faceIndex];
+					for (i = 0; i < face.cl.Length; i++)
+					{
+						corners[i] = new LU(face.cl[i]);
+					}
+					start = 0;
+					LU.L(lowest, corners[0]);
+					for (i = 1; i < face.cl.Length; i++)
+					{
+						if (corners[i].cu < lowest.cu)
+						{
+							LU.L(lowest, corners[i]);
+							start = i;
+						}
+						else if (corners[i].cu == lowest.cu && corners[i].M < lowest.M)
+						{
+							LU.L(lowest, corners[i]);
+							start = i;
+						}
+					}
+					if (start <= 0)
+					{
+						continue;
+					}
+					flags = face.cj & 0x10;
+					for (i = 0; i < face.cl.Length; i++)
+					{
+						int source = (i + start) % face.cl.Length;
+						LU.L(face.cl[i], corners[source]);
+						if ((edgeMasks[source] & face.cj) != 0)
+						{
+							flags += 1 << i;
+						}
+					}
+					face.cj = flags;
+				}
+			}
+			catch (Exception exception)
+			{
+				Logging.Log(this, QW.L(3086), exception.Message, LoggingType.Error);
+			}
+		}
+
+		/// <summary>
+		/// The same rotation as the x version, keyed only on the smallest z and limited to the
+		/// faces in [first, end).
+		/// </summary>
+		private void NormalizeFaceStartByZ(int first, int end)
+		{
+			try
+			{
+				int i = 0;
+				int start = 0;
+				int flags = 0;
+				int faceIndex = 0;
+				LU[] corners = new LU[4];
+				LU lowest = new LU(0);
+				for (faceIndex = first; faceIndex < end; faceIndex++)
+				{
+					SQ face = bk[faceIndex];
+					for (i = 0; i < face.cl.Length; i++)
+					{
+						corners[i] = new LU(face.cl[i]);
+					}
+					start = 0;
+					LU.L(lowest, corners[0]);
+					for (i = 1; i < face.cl.Length; i++)
+					{
+						if (corners[i].P < lowest.P)
+						{
+							LU.L(lowest, corners[i]);
+							start = i;
+						}
+					}
+					if (start <= 0)
+					{
+						continue;
+					}
+					flags = face.cj & 0x10;
+					for (i = 0; i < face.cl.Length; i++)
+					{
+						int source = (i + start) % face.cl.Length;
+						LU.L(face.cl[i], corners[source]);
+						if ((edgeMasks[source] & face.cj) != 0)
+						{
+							flags += 1 << i;
+						}
+					}
+					face.cj = flags;
+				}
+			}
+			catch (Exception exception)
+			{
+				Logging.Log(this, QW.L(3125), exception.Message, LoggingType.Error);
+			}
+		}
+
+		/// <summary>
+		/// Sorts faces by the x index of their first corner. The x pass must run first so that
+		/// corner 0 is the leftmost corner. Returns the start index of each run of equal x,
+		/// followed by bk.Count as an end marker. Example: x indices 0, 0, 3 give 0, 2, 3. An empty
+		/// face list throws and returns null.
+		/// </summary>
+		private IntegerList SortFacesByX()
+		{
+			try
+			{
+				int gap = 0;
+				int j = 0;
+				int i = 0;
+				int currentX = 0;
+				SQ swap = default(SQ);
+				IntegerList groupStarts = new IntegerList(10);
+				for (gap = bk.Count / 2; gap > 0; gap /= 2)
+				{
+					for (i = gap; i < bk.Count; i++)
+					{
+						for (j = i - gap; j >= 0 && bk[j].cl[0].cu > bk[j + gap].cl[0].cu; j -= gap)
+						{
+							swap = new SQ(bk[j]);
+							SQ.L(bk[j], bk[j + gap]);
+							SQ.L(bk[j + gap], swap);
+						}
+					}
+				}
+				groupStarts.Add(0);
+				currentX = bk[0].cl[0].cu;
+				for (i = 0; i < bk.Count; i++)
+				{
+					SQ face = bk[i];
+					if (face.cl[0].cu > currentX)
+					{
+						currentX = face.cl[0].cu;
+						groupStarts.Add(i);
+					}
+				}
+				groupStarts.Add(bk.Count);
+				return groupStarts;
+			}
+			catch (Exception exception)
+			{
+				Logging.Log(this, QW.L(3164), exception.Message, LoggingType.Error);
+				return null;
+			}
+		}
+
+		/// <summary>
+		/// Gap sort restricted to [first, end). j is offset by first so that indices outside the
+		/// group are never compared.
+		/// </summary>
+		private void SortFacesByZ(int first, int end)
+		{
+			try
+			{
+				int gap = 0;
+				int i = 0;
+				int count = end - first;
+				for (gap = count / 2; gap > 0; gap /= 2)
+				{
+					for (i = gap; i < count; i++)
+					{
+						for (int j = i - gap + first; j >= first && bk[j].cl[0].P > bk[j + gap].cl[0].P; j -= gap)
+						{
+							SQ swap = new SQ(bk[j]);
+							SQ.L(bk[j], bk[j + gap]);
+							SQ.L(bk[j + gap], swap);
+						}
+					}
+				}
+			}
+			catch (Exception exception)
+			{
+				Logging.Log(this, QW.L(3195), exception.Message, LoggingType.Error);
+			}
+		}
+
+		/// <summary>
+		/// Stores a direction scaled so that |x| + |y| = 1, with z scaled by the same factor.
+		/// Example: delta (3, -1, 2) has sum 4 and gives (0.75, -0.25, 0.5). A delta whose x and y
+		/// both lie within br stores a zero vector.
+		/// </summary>
+		internal bool L(Vector3 from, Vector3 to)
+		{
+			Vector3 delta = to - from;
+			double absX = Math.Abs(delta.x);
+			double absY = Math.Abs(delta.y);
+			double sum = absX + absY;
+			if (absX <= br && absY <= br)
+			{
+				bl.Add(new Vector3());
+			}
+			else
+			{
+				bl.Add(new Vector3(delta.x / sum, delta.y / sum, delta.z / sum));
+			}
+			return true;
+		}
+
+		internal Vector3 L(LU vertex)
+		{
+			return new Vector3(bh[vertex.cu], bi[vertex.M], bj[vertex.P]);
+		}
+
+		private bool AddSegment(LU start, LU end, int faceIndex, int directionIndex)
+		{
+			newSegments = new NQ
+			{
+				ce = ((newSegments != null) ? newSegments : null),
+				cb = faceIndex,
+				M = directionIndex,
+				P = L(start),
+				T = L(end)
+			};
+			newSegments.L();
+			return true;
+		}
+
+		private NQ CreateSegment(Vector3 start, Vector3 end, NQ source)
+		{
+			NQ segment = new NQ
+			{
+				ce = null,
+				cb = source.cb,
+				M = source.M,
+				P = new Vector3(start),
+				T = new Vector3(end)
+			};
+			segment.L();
+			return segment;
+		}
+
+		private bool CreateFaceList(int first, int end)
+		{
+			try
+			{
+				ZU last = (newFaces = new ZU(this, first));
+				ZU next = null;
+				for (int i = first + 1; i < end; i++)
+				{
+					next = (last.ct = new ZU(this, i));
+					last = next;
+				}
+				return true;
+			}
+			catch (Exception exception)
+			{
+				Logging.Log(this, QW.L(3226), exception.Message, LoggingType.Error);
+				return false;
+			}
+		}
+
+		private void RemoveFace(ref ZU head, ref ZU current, ref ZU previous)
+		{
+			if (current.Equals(head))
+			{
+				head = current.ct;
+				current = null;
+				current = head;
+				return;
+			}
+			previous.ct = current.ct;
+			current = null;
+			current = previous.ct;
+		}
+
+		/// <summary>
+		/// Intersects two lines in the xy plane. A determinant within bt means the lines are
+		/// parallel and gives null. z is taken along the first line.
+		/// </summary>
+		private Vector3 IntersectLines(Vector3 origin, Vector3 direction, Vector3 otherOrigin, Vector3 otherDirection)
+		{
+			double determinant = direction.y * otherDirection.x - direction.x * otherDirection.y;
+			if (Math.Abs(determinant) <= bt)
+			{
+				return null;
+			}
+			double t = ((otherOrigin.y - origin.y) * otherDirection.x - (otherOrigin.x - origin.x) * otherDirection.y) / determinant;
+			return new Vector3(origin.x + t * direction.x, origin.y + t * direction.y, origin.z + t * direction.z);
+		}
+
+		/// <summary>
+		/// Measures the position along the larger of the x and y extents, so steep edges do not
+		/// divide by a tiny x. Results within bt of 0 or 1 snap to exactly 0 or 1.
+		/// </summary>
+		private double GetParameter(Vector3 start, Vector3 end, Vector3 point)
+		{
+			double t = 0.0;
+			Vector2 delta = new Vector2(end.x - start.x, end.y - start.y);
+			if (Math.Abs(delta.x) > 1E-99)
+			{
+				t = (point.x - start.x) / delta.x;
+			}
+			if (Math.Abs(delta.x) < Math.Abs(delta.y))
+			{
+				t = (point.y - start.y) / delta.y;
+			}
+			if (Math.Abs(t) < bt)
+			{
+				return 0.0;
+			}
+			if (Math.Abs(t - 1.0) < bt)
+			{
+				return 1.0;
+			}
+			return t;
+		}
+
+		/// <summary>
+		/// A hit counts only when it falls within the polygon edge, including its ends. Ends are
+		/// told apart with a fixed 1e-10 tolerance, which GetParameter's snapping to 0 and 1 makes
+		/// reachable.
+		/// </summary>
+		private IntersectionKind IntersectEdge(Vector3 origin, Vector3 direction, Vector3 edgeStart, Vector3 edgeDirection, Vector3 edgeEnd, out Vector3 intersection)
+		{
+			intersection = IntersectLines(origin, direction, edgeStart, edgeDirection);
+			if (intersection != null)
+			{
+				double t = GetParameter(edgeStart, edgeEnd, intersection);
+				if (t >= 0.0 && t <= 1.0)
+				{
+					if (Math.Abs(t) < 1E-10)
+					{
+						return IntersectionKind.AtStart;
+					}
+					if (Math.Abs(t - 1.0) < 1E-10)
+					{
+						return IntersectionKind.AtEnd;
+					}
+					return IntersectionKind.Inside;
+				}
+			}
+			return IntersectionKind.None;
+		}
+
+		private bool SamePoint(Vector3 first, Vector3 second)
+		{
+			return Math.Abs(first.x - second.x) < br && Math.Abs(first.y - second.y) < br;
+		}
+
+		/// <summary>
+		/// enter and exit are where the segment's line crosses the face outline. If neither
+		/// crossing point lies above the face plane by more than -bu, the face cannot hide anything
+		/// here. Otherwise the part of the segment between the crossings is cut away. Depending on
+		/// where the ends fall, this shortens the segment, replaces it, marks it for removal with
+		/// cb = -1, or splits it and links the new tail after it.
+		/// </summary>
+		private bool ClipSegment(bool startBehind, bool endBehind, Vector3 enter, Vector3 exit, SQ face, ref NQ segment, out int added)
+		{
+			added = 0;
+			double lower = 0.0;
+			double upper = 1.0;
+			double enterDepth = enter.z - face.ck.ZCoordinate(enter);
+			double exitDepth = exit.z - face.ck.ZCoordinate(exit);
+			bool enterAbove = enterDepth > 0.0 - bu;
+			bool exitAbove = exitDepth > 0.0 - bu;
+			if (!enterAbove && !exitAbove)
+			{
+				return true;
+			}
+			Vector3 start = new Vector3(segment.P);
+			Vector3 end = new Vector3(segment.T);
+			double startParam = GetParameter(enter, exit, start);
+			double endParam = GetParameter(enter, exit, end);
+			if ((startParam <= lower && endParam <= lower) || (startParam >= upper && endParam >= upper))
+			{
+				return true;
+			}
+			// One end in front and one behind means the segment pierces the plane. Only the part
+			// up to the piercing point can be hidden, so the rest is split off as its own segment
+			// and left untouched.
+			if (!startBehind && endBehind)
+			{
+				Vector3 pierce = face.ck.RayIntersection(start, bl[segment.M], bt);
+				if (pierce != null)
+				{
+					endParam = GetParameter(enter, exit, pierce);
+					if (endParam <= lower)
+					{
+						if (startParam <= lower)
+						{
+							return true;
+						}
+						pierce = new Vector3(enter);
+						endParam = 0.0;
+					}
+					else if (endParam >= upper)
+					{
+						if (startParam >= upper)
+						{
+							return true;
+						}
+						pierce = new Vector3(exit);
+						endParam = 1.0;
+					}
+					if (SamePoint(start, pierce))
+					{
+						segment.P = pierce;
+						if (SamePoint(end, pierce))
+						{
+							segment.cb = -1;
+						}
+						else
+						{
+							segment.L();
+						}
+						return true;
+					}
+					segment.T.CopyValuesFrom(pierce);
+					if (!SamePoint(end, pierce))
+					{
+						added = 1;
+						NQ rest = CreateSegment(pierce, end, segment);
+						if (rest == null)
+						{
+							return false;
+						}
+						NQ following = segment.ce;
+						segment.ce = rest;
+						rest.ce = following;
+						segment.L();
+					}
+					end.CopyValuesFrom(pierce);
+				}
+				else
+				{
+					return true;
+				}
+			}
+			Vector3 point = new Vector3(exit);
+			if (startParam >= lower && startParam <= upper)
+			{
+				if (endParam >= lower && endParam <= upper)
+				{
+					segment.cb = -1;
+					return true;
+				}
+				if (endParam <= lower)
+				{
+					point = new Vector3(enter);
+				}
+				if (SamePoint(end, point))
+				{
+					segment.cb = -1;
+					return true;
+				}
+				segment.P = point;
+				segment.L();
+				return true;
+			}
+			if (endParam >= lower && endParam <= upper)
+			{
+				if (startParam <= lower)
+				{
+					point = new Vector3(enter);
+				}
+				if (SamePoint(start, point))
+				{
+					segment.cb = -1;
+					return true;
+				}
+				segment.T = point;
+				segment.L();
+				return true;
+			}
+			Vector3 first = new Vector3(enter);
+			Vector3 second = new Vector3(exit);
+			if (startParam >= upper)
+			{
+				first = new Vector3(exit);
+				second = new Vector3(enter);
+			}
+			if (!SamePoint(start, first))
+			{
+				segment.T = first;
+				segment.L();
+			}
+			else
+			{
+				if (SamePoint(end, second))
+				{
+					segment.cb = -1;
+				}
+				else
+				{
+					segment.P = second;
+					segment.L();
+				}
+				return true;
+			}
+			if (!SamePoint(end, second))
+			{
+				added = 1;
+				NQ tail = CreateSegment(second, end, segment);
+				if (tail == null)
+				{
+					return false;
+				}
+				NQ followingTail = segment.ce;
+				segment.ce = tail;
+				tail.ce = followingTail;
+			}
+			return true;
+		}
+
+		/// <summary>
+		/// Bounding boxes are compared first, widened by br, so a segment and face that are far
+		/// apart cost nothing.
+		/// </summary>
+		private bool ClipSegmentByFace(bool startBehind, bool endBehind, ZU face, ref NQ segment, ref int added)
+		{
+			NQ current = segment;
+			if (current.cd.x < face.cr.x - br || current.cc.x > face.cs.x + br || current.cd.y < face.cr.y - br || current.cc.y > face.cs.y + br)
+			{
+				return true;
+			}
+			Vector3 start = new Vector3(current.P);
+			SQ polygon = bk[face.cp];
+			int edgeCount = polygon.cl.Length;
+			int hits = 0;
+			Vector3 intersection = null;
+			Vector3 enter = new Vector3();
+			Vector3 exit = new Vector3();
+			for (int i = 0; i < edgeCount; i++)
+			{
+				// If no edge has been hit when the last edge is reached, that edge alone cannot
+				// give a crossing pair, so the loop stops.
+				if (i == edgeCount - 1 && hits == 0)
+				{
+					break;
+				}
+				int next = i + 1;
+				if (next >= polygon.cl.Length)
+				{
+					next = 0;
+				}
+				Vector3 edgeStart = polygon.L(i);
+				Vector3 edgeEnd = polygon.L(next);
+				IntersectionKind kind = IntersectEdge(start, bl[current.M], edgeStart, bl[face.cq[i]], edgeEnd, out intersection);
+				if (kind != IntersectionKind.None)
+				{
+					hits++;
+					// A hit at an edge's end is also the start of the next edge, so the next edge
+					// is skipped to avoid counting the shared corner twice.
+					if (kind == IntersectionKind.AtEnd)
+					{
+						i++;
+					}
+					else if (kind == IntersectionKind.AtStart)
+					{
+						// A hit at an edge's start is shared with the closing edge, so the loop is
+						// shortened to keep that edge from counting it again.
+						edgeCount--;
+					}
+					if (hits == 1)
+					{
+						enter = new Vector3(intersection);
+					}
+					else
+					{
+						exit = new Vector3(intersection);
+						break;
+					}
+				}
+			}
+			if (hits == 2)
+			{
+				// Swapping the ends keeps the behind end in T, which is the order ClipSegment
+				// expects.
+				if (startBehind)
+				{
+					current.P = new Vector3(current.T);
+					current.T = start;
+					startBehind = false;
+					endBehind = true;
+				}
+				return ClipSegment(startBehind, endBehind, enter, exit, polygon, ref segment, out added);
+			}
+			return true;
+		}
+
+		private void RemoveSegment(ref NQ head, ref NQ current, ref NQ previous)
+		{
+			if (current.Equals(head))
+			{
+				head = current.ce;
+				current = head;
+			}
+			else
+			{
+				previous.ce = current.ce;
+				current = previous.ce;
+			}
+		}
+
+		/// <summary>
+		/// Clips every segment in the list against every face in turn. A segment is skipped when it
+		/// belongs to the face itself, or when its largest z does not exceed the face's smallest z.
+		/// The 100000 guards stop a corrupted list from looping forever.
+		/// </summary>
+		private bool ClipSegments(ZU faces, ref NQ segments)
+		{
+			if (faces == null || segments == null)
+			{
+				return true;
+			}
+			int added = 0;
+			int segmentCount = 0;
+			ZU face = faces;
+			NQ previous = null;
+			NQ current = null;
+			int faceGuard = 0;
+			while (face != null)
+			{
+				int faceIndex = face.cp;
+				faceGuard++;
+				if (faceGuard > 100000)
+				{
+					break;
+				}
+				segmentCount = 0;
+				current = segments;
+				int segmentGuard = 0;
+				while (current != null)
+				{
+					segmentCount++;
+					segmentGuard++;
+					if (segmentGuard > 100000)
+					{
+						break;
+					}
+					if (current.cb == faceIndex || !(current.cd.z > face.cr.z))
+					{
+						previous = current;
+						current = previous.ce;
+						continue;
+					}
+					added = 0;
+					SQ polygon = bk[faceIndex];
+					double startDepth = current.P.z - polygon.ck.ZCoordinate(current.P);
+					double endDepth = current.T.z - polygon.ck.ZCoordinate(current.T);
+					// When both ends are below the plane by less than bu, the face is not tested
+					// against this segment.
+					bool startBehind = startDepth < bu;
+					bool endBehind = endDepth < bu;
+					if (!startBehind || !endBehind)
+					{
+						if (!ClipSegmentByFace(startBehind, endBehind, face, ref current, ref added))
+						{
+							return false;
+						}
+						if (current.cb == -1)
+						{
+							RemoveSegment(ref segments, ref current, ref previous);
+							segmentCount--;
+							continue;
+						}
+					}
+					previous = current;
+					// A tail split off by this face has already been clipped by it, so the walk
+					// steps past it.
+					if (added != 0)
+					{
+						previous = current.ce;
+					}
+					current = previous.ce;
+				}
+				if (segments == null)
+				{
+					break;
+				}
+				face = face.ct;
+			}
+			if (segments == newSegments)
+			{
+				newSegmentCount = segmentCount;
+			}
+			else
+			{
+				activeSegmentCount = segmentCount;
+			}
+			return true;
+		}
+
+		/// <summary>
+		/// Only flagged edges that do not collapse to a point in xy become segments. Only opaque
+		/// faces with a plane that is not edge-on (|n.z| &gt; br) stay in the face list, because
+		/// only those can hide edges. The new segments are then clipped against the faces of their
+		/// own group.
+		/// </summary>
+		private bool CollectNewSegments()
+		{
+			ZU face = newFaces;
+			ZU previous = null;
+			newSegments = null;
+			newSegmentCount = 0;
+			while (face != null)
+			{
+				SQ polygon = bk[face.cp];
+				for (int i = 0; i < polygon.cl.Length; i++)
+				{
+					if ((edgeMasks[i] & polygon.cj) == 0)
+					{
+						continue;
+					}
+					int next = (i + 1) % polygon.cl.Length;
+					LU edgeStart = polygon.cl[i];
+					LU edgeEnd = polygon.cl[next];
+					if (edgeStart.cu != edgeEnd.cu || edgeStart.M != edgeEnd.M)
+					{
+						if (!AddSegment(edgeStart, edgeEnd, face.cp, face.cq[i]))
+						{
+							return false;
+						}
+						newSegmentCount++;
+					}
+				}
+				if (polygon.ck != null && (polygon.cj & 0x10) != 0 && Math.Abs(polygon.ck.n.z) > br)
+				{
+					previous = face;
+					face = previous.ct;
+					continue;
+				}
+				RemoveFace(ref newFaces, ref face, ref previous);
+				newFaceCount--;
+			}
+			if (newSegments == null || newFaces == null)
+			{
+				return true;
+			}
+			return ClipSegments(newFaces, ref newSegments);
+		}
+
+		private bool EmitSegment(NQ segment)
+		{
+			SQ face = bk[segment.cb];
+			bm.M(new JU(segment, face.ci));
+			return true;
+		}
+
+		/// <summary>
+		/// New faces clip the old segments, and then old faces clip the new segments. Each pair is
+		/// handled once before the lists merge in RetireFinished.
+		/// </summary>
+		private bool Advance(double sweepX)
+		{
+			if (!ClipSegments(newFaces, ref activeSegments))
+			{
+				return false;
+			}
+			if (!ClipSegments(activeFaces, ref newSegments))
+			{
+				return false;
+			}
+			return RetireFinished(sweepX);
+		}
+
+		/// <summary>
+		/// Faces whose largest x is at or left of sweepX can no longer cover later edges, so they
+		/// are dropped. Segments in that range are final and are emitted. Both new lists are then
+		/// appended after the survivors.
+		/// </summary>
+		private bool RetireFinished(double sweepX)
+		{
+			ZU face = activeFaces;
+			ZU previousFace = null;
+			NQ segment = activeSegments;
+			NQ previousSegment = null;
+			while (face != null)
+			{
+				if (face.cs.x <= sweepX)
+				{
+					RemoveFace(ref activeFaces, ref face, ref previousFace);
+					activeFaceCount--;
+					continue;
+				}
+				previousFace = face;
+				face = previousFace.ct;
+			}
+			if (previousFace != null)
+			{
+				previousFace.ct = newFaces;
+			}
+			else
+			{
+				activeFaces = newFaces;
+			}
+			while (segment != null)
+			{
+				if (segment.cd.x <= sweepX)
+				{
+					if (!EmitSegment(segment))
+					{
+						return false;
+					}
+					RemoveSegment(ref activeSegments, ref segment, ref previousSegment);
+					activeSegmentCount--;
+				}
+				else
+				{
+					previousSegment = segment;
+					segment = previousSegment.ce;
+				}
+			}
+			if (previousSegment != null)
+			{
+				previousSegment.ce = newSegments;
+			}
+			else
+			{
+				activeSegments = newSegments;
+			}
+			return true;
+		}
+
+		private bool Sweep()
+		{
+			try
+			{
+				NormalizeFaceStartByX();
+				IntegerList groupStarts = SortFacesByX();
+				if (groupStarts == null)
+				{
+					return false;
+				}
+				for (int i = 0; i < groupStarts.Count - 1; i++)
+				{
+					// sweepX sits bu left of the group's x, so geometry that only touches the new
+					// group is not retired too early.
+					double sweepX = bk[groupStarts[i]].gt(0) - bu;
+					NormalizeFaceStartByZ(groupStarts[i], groupStarts[i + 1]);
+					newFaceCount = groupStarts[i + 1] - groupStarts[i];
+					if (newFaceCount > 1)
+					{
+						SortFacesByZ(groupStarts[i], groupStarts[i + 1]);
+					}
+					if (!CreateFaceList(groupStarts[i], groupStarts[i + 1]))
+					{
+						return false;
+					}
+					if (!CollectNewSegments())
+					{
+						return false;
+					}
+					if (!Advance(sweepX))
+					{
+						return false;
+					}
+					activeSegmentCount += newSegmentCount;
+					activeFaceCount += newFaceCount;
+				}
+				// Segments still active after the last group are final.
+				for (NQ segment = activeSegments; segment != null; segment = segment.ce)
+				{
+					if (!EmitSegment(segment))
+					{
+						return false;
+					}
+				}
+				newSegmentCount = 0;
+				newFaceCount = 0;
+				activeSegmentCount = 0;
+				activeFaceCount = 0;
+				return true;
+			}
+			catch (Exception exception)
+			{
+				Logging.Log(this, QW.L(3261), exception.Message, LoggingType.Error);
+				return false;
+			}
+		}
+
+		private bool CompactAxis(YQ axis)
+		{
+			int count = vertexCount;
+			int[] indexMap = new int[count];
+			bool sorted = false;
+			DoubleList values = null;
+			switch (axis)
+			{
+			case YQ.L:
+				sorted = SortCoordinates(count, bh, indexMap, ref bv.x);
+				values = bh;
+				break;
+			case YQ.M:
+				sorted = SortCoordinates(count, bi, indexMap, ref bv.y);
+				values = bi;
+				break;
+			case YQ.P:
+				sorted = SortCoordinates(count, bj, indexMap, ref bv.z);
+				values = bj;
+				break;
+			}
+			if (!sorted)
+			{
+				return false;
+			}
+			if (!RemapCoordinates(axis, indexMap, ref values))
+			{
+				return false;
+			}
+			switch (axis)
+			{
+			case YQ.L:
+				bh.Clear();
+				bh = values;
+				break;
+			case YQ.M:
+				bi.Clear();
+				bi = values;
+				break;
+			case YQ.P:
+				bj.Clear();
+				bj = values;
+				break;
+			}
+			return true;
+		}
+
+		private bool CompactCoordinates()
+		{
+			if (!CompactAxis(YQ.L))
+			{
+				return false;
+			}
+			if (!CompactAxis(YQ.M))
+			{
+				return false;
+			}
+			if (!CompactAxis(YQ.P))
+			{
+				return false;
+			}
+			IEnumerator enumerator = bk.GetEnumerator();
+			try
+			{
+				while (enumerator.MoveNext())
+				{
+					((SQ)enumerator.Current).M();
+				}
+			}
+			finally
+			{
+				if (enumerator is IDisposable disposable)
+				{
+					disposable.Dispose();
+				}
+			}
+			return true;
+		}
+
+		private PU GroupSegments()
+		{
+			PU groups = new PU(10);
+			IEnumerator enumerator = bm.GetEnumerator();
+			try
+			{
+				while (enumerator.MoveNext())
+				{
+					JU segment = (JU)enumerator.Current;
+					hVisSegGroup group = groups.U(segment.L);
+					if (group != null)
+					{
+						group.db.M(segment);
+					}
+					else
+					{
+						(group = new hVisSegGroup(this)).db.M(segment);
+						groups.M(group);
+					}
+				}
+			}
+			finally
+			{
+				if (enumerator is IDisposable disposable)
+				{
+					disposable.Dispose();
+				}
+			}
+			return groups;
+		}
+
+		/// <summary>
+		/// Caller handlers are used only when both are set. Otherwise segments are grouped by tag
+		/// and each group builds its own polylines.
+		/// </summary>
+		private Poly2List BuildPolyLines()
+		{
+			Poly2List poly2List = new Poly2List();
+			if (createPolyLinesHandler != null && getPolyLinesFromTagHandler != null)
+			{
+				foreach (JU segment in bm)
+				{
+					createPolyLinesHandler(this, segment);
+				}
+				foreach (JU segment in bm)
+				{
+					Poly2List value = getPolyLinesFromTagHandler(this, segment.L);
+					if (value != null)
+					{
+						poly2List.AddRange(value);
+					}
+				}
+			}
+			else
+			{
+				foreach (hVisSegGroup item in GroupSegments())
+				{
+					Poly2List value2 = item.FindPolyLines();
+					if (value2 != null)
+					{
+						poly2List.AddRange(value2);
+					}
+				}
+			}
+			return poly2List;
+		}
+
+		private void Clear()
+		{
+			newSegmentCount = (activeSegmentCount = (activeFaceCount = 0));
+			bj = (bi = (bh = null));
+			bl = null;
+			bk = null;
+			bm = null;
+		}
+
+		/// <summary>
+		/// Each triangle stores its own three vertices, so shared corners are not merged here.
+		/// Compute's coordinate compaction merges them later. Bits 1, 2 and 4 mark edges 1-2, 2-3
+		/// and 3-1 as drawable, and bit 16 marks the face as opaque so it can hide other edges.
+		/// </summary>
+		public bool AddTriangle(Vector3 p1, Vector3 p2, Vector3 p3, bool visible12, bool visible23, bool visible31, bool transparent, object tag)
+		{
+			try
+			{
+				double scale = 1.0;
+				SQ face = new SQ(this, 3);
+				if (!transparent)
+				{
+					face.cj |= 16;
+				}
+				if (visible12)
+				{
+					face.cj |= 1;
+				}
+				if (visible23)
+				{
+					face.cj |= 2;
+				}
+				if (visible31)
+				{
+					face.cj |= 4;
+				}
+				face.ci = tag;
+				int count = bh.Count;
+				_ = bh.Add(p1.x * scale);
+				_ = bi.Add(p1.y * scale);
+				_ = bj.Add(p1.z * scale);
+				_ = bh.Add(p2.x * scale);
+				_ = bi.Add(p2.y * scale);
+				_ = bj.Add(p2.z * scale);
+				_ = bh.Add(p3.x * scale);
+				_ = bi.Add(p3.y * scale);
+				_ = bj.Add(p3.z * scale);
+				vertexCount = bh.Count;
+				face.cl[0] = new LU(count);
+				face.cl[1] = new LU(count + 1);
+				face.cl[2] = new LU(count + 2);
+				bk.M(face);
+				return true;
+			}
+			catch
+			{
+				return false;
+			}
+		}
+
+		/// <summary>
+		/// This instance is single use. Clear nulls the coordinate, face and segment lists, so a
+		/// later AddTriangle or Compute throws inside its try and returns false or null.
+		/// </summary>
+		public Poly2List Compute()
+		{
+			try
+			{
+				// Fewer than three stored x values means no triangle was added, and that gives an
+				// empty result. A sweep that emits no segment gives null instead.
+				if (bh.Count < 3)
+				{
+					return new Poly2List();
+				}
+				if (!CompactCoordinates())
+				{
+					return null;
+				}
+				if (!Sweep())
+				{
+					return null;
+				}
+				if (bm.Count < 1)
+				{
+					return null;
+				}
+				// Clear runs only after the polylines are built, because BuildPolyLines and the
+				// handlers still read the emitted segments.
+				Poly2List result = BuildPolyLines();
+				Clear();
+				return result;
+			}
+			catch
+			{
+				return null;
+			}
+		}
+	}
+}

@@ -1,0 +1,57 @@
+using System.Windows.Forms;
+using Brivelin.CyCore;
+using Brivelin.CyCore.Collections;
+using Brivelin.CyCore.Data;
+using Brivelin.CyCore.Tools;
+using Brivelin.CyMath;
+using Brivelin.MeltaBex;
+using Brivelin.CyGUI;
+using Brivelin.CyGUI.Controls;
+using Brivelin.PrilaZo;
+using Brivelin.MeltaBex.Public;
+using Brivelin.MeltaBex.PropertyPage;
+using Brivelin.MeltaBex.Light3i;
+using Brivelin.MeltaBex.Tools.Visu3d;
+using Brivelin.CyCore.Visu;
+using Brivelin.CySolid;
+using DortaRo.Elements;
+using DortaRo.Elements.SurfaceElements;
+using DortaRo.Common.Commands;
+using DortaRo.Elements.BarElements;
+using Brivelin.AECPlus.Elements.Coordinates;
+using Brivelin.AECPlus.Elements.Common;
+using Brivelin.CyNcStruct;
+using Brivelin.CyAEC;
+
+
+namespace DortaRo.Elements.SlabElements
+{
+	#region //-- Enumeration Slabtype
+	/// <summary>
+	/// Legt die Lage der Decke fest.
+	/// </summary>
+	public enum eSlabLocation
+	{
+		/// <summary>
+		/// bottom has the value 0, so a slab whose location is never set is treated as bottom.
+		/// Reordering these members changes stored or defaulted values.
+		/// </summary>
+		bottom, 
+		middle,
+		top
+	}
+
+	/// <summary>
+	/// Legt die Sweep-Richtung der Decken fest.
+	/// </summary>
+	public enum eSlabSweepDirection
+	{
+		/// <summary>
+		/// local_angled has the value 0 and is the default sweep direction. Reordering the members
+		/// changes the meaning of stored values.
+		/// </summary>
+		local_angled,
+		global_verticalmiddle
+	}
+	#endregion
+}

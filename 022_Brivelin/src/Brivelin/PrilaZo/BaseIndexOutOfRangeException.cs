@@ -1,0 +1,52 @@
+using System;
+using System.Reflection;
+
+namespace Brivelin.PrilaZo
+{
+	/// <summary>
+	///	The exception that is thrown when an array index is out of bounds.
+	/// </summary>
+	public class BaseIndexOutOfRangeException : BaseException
+	{
+		#region Constructors
+
+		/// <summary>
+		///	Initializes a new instance of the <see cref="BaseIndexOutOfRangeException"/> class.
+		/// </summary>
+		public BaseIndexOutOfRangeException( )
+				: this( string.Empty, null, Assembly.GetCallingAssembly( ), true ) { }
+
+		/// <summary>
+		///	Initializes a new instance of the <see cref="BaseIndexOutOfRangeException"/> class.
+		/// </summary>
+		/// <param name="message">The message that describes the error.</param>
+		public BaseIndexOutOfRangeException( string message )
+				: this( message, null, Assembly.GetCallingAssembly( ), true ) { }
+
+		/// <summary>
+		///	Initializes a new instance of the <see cref="BaseIndexOutOfRangeException"/> class.
+		/// </summary>
+		/// <param name="message">The message that describes the error.</param>
+		/// <param name="inner">The exception that is the cause of the current exception, or a null reference (<b>Nothing</b> in Visual Basic) 
+		///	if no inner exception is specified.</param>
+		public BaseIndexOutOfRangeException( string message, Exception inner )
+				: this( message, inner, Assembly.GetCallingAssembly( ), true ) { }
+
+		/// <summary>
+		///	Initializes a new instance of the <see cref="BaseIndexOutOfRangeException"/> class.
+		/// </summary>
+		internal BaseIndexOutOfRangeException( string message, Exception inner,
+			Assembly callingAssembly, bool log )
+				: base( message, inner, callingAssembly, false )
+		{
+			// Logged once here. The base was passed log=false and the level check in BaseException
+			// does not apply.
+			if( log )
+			{
+				Logging.Log( null, this.Message, LoggingType.ExceptionThrown );
+			}
+		}
+
+		#endregion
+	}
+}

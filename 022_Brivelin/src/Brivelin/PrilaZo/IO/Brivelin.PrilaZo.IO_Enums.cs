@@ -1,0 +1,65 @@
+namespace Brivelin.PrilaZo.IO
+{
+  using System;
+
+  #region Brivelin.PrilaZo.IO Namespace Enums
+
+  /// <summary>
+  /// Unknown is pinned at 0x62, so Custom comes after it at 0x63.
+  /// </summary>
+  public enum CyFileType
+  {
+    Any = 0,
+    Document,
+    Object,
+    Image,
+    Material,
+    Graphics2D,
+    Pattern,
+    Report,
+    ReportTemplate,
+    Text,
+    Unknown = 0x62,
+    Custom
+  }
+
+  /// <summary>
+  /// When a referenced file is embedded.
+  /// </summary>
+  public enum FileEmbeddingType
+  {
+    Never
+    , Always
+    , OnlyIfNotFound
+    , OnlyIfNotLocal
+  }
+
+  [Flags]
+  public enum FileTypeCategoryFlags
+  {
+    AllowUseObjectSize = 0x1
+  }
+
+  /// <summary>
+  /// Custom is 99, set apart from the built-in categories.
+  /// </summary>
+  public enum FileTypeCategoryType
+  {
+    Backgrounds
+    , NormalMaps
+    , Custom = 99
+  }
+
+  /// <summary>
+  /// Bit flags that can be combined; None is 0.
+  /// </summary>
+  [Flags]
+  public enum PathFlags
+  {
+    None = 0,
+    ReadOnly = 0x01,
+    Network = 0x02
+  }
+
+  #endregion
+}

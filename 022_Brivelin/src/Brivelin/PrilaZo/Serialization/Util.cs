@@ -1,0 +1,63 @@
+using System;
+using System.Security.Permissions;
+using System.Runtime.Serialization;
+using System.Runtime.Serialization.Formatters.Binary;
+using Microsoft.Win32;
+
+namespace Brivelin.PrilaZo.Serialization
+{
+	public sealed class Util
+	{
+		private	Util() {}
+
+		static IFormatter _Default;
+		public	static IFormatter	DefaultFormatter 
+		{
+			get
+			{
+				if (_Default == null)
+				{
+					_Default = new BinaryFormatter(null, new StreamingContext(System.Runtime.Serialization.StreamingContextStates.All, new SerializationContext()));
+					((BinaryFormatter)_Default).AssemblyFormat = System.Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple;
+					_Default.Binder = new DefaultSerializationBinder();
+				}
+				return _Default;
+			}
+		}
+
+		/// <summary>
+		/// Returns a string containing the full name of a Type you give it and the name of its assembly
+		/// (the full assembly name is kept only for System assemblies.)
+		/// </summary>
+
+		public	static	string	GetSmartTypeDescription(Type type)
+		{
+			if (type == null) return string.Empty;
+
+			string assemblyName = type.Assembly.FullName;
+			int strip = assemblyName.IndexOf(",");
+			if (strip >= 0)
+			{
+				if (!assemblyName.StartsWith("System"))
+					assemblyName = assemblyName.Substring(0, strip);
+			}
+			return string.Format("{0}, {1}", type.FullName, assemblyName);
+		}
+
+		/// <summary>
+		/// Tries to deserialize a value from a SerializationInfo.
+		/// If it cannot find a value by that name, it will return the defaultValue.
+		/// This function will never fail.
+		/// </summary>
+
+		public	static	TValue	Deserialize<TValue>(SerializationInfo info, string valueName, TValue defaultValue)
+		{
+			try
+			{
+				foreach (SerializationEntry se in info) { if (se.Name == valueName) return  (TValue)info.GetValue(valueName, defaultValue == null ? typeof(TValue) : defaultValue.GetType()); }
+			}
+			catch {}
+			return defaultValue;
+		}
+	}
+}

@@ -1,0 +1,53 @@
+namespace Brivelin.PlugIns.PsiTherm
+{
+  public enum BoundaryType
+  {
+    inside = 0,
+    outside = 1,
+    free = 2,
+    adiabat = 3,
+    earth = 4,
+    insideFree = 5,
+    outsideFree = 6,
+  }
+
+  public enum eCalculationType
+  {
+    error = 0,
+    psiValue = 1,
+    fRSI = 3,
+  }
+
+  public enum eMeshDensity
+  {
+    veryTenuous = 0,
+    tenuous = 1,
+    middle = 2,
+    gross = 3,
+  }
+
+  public enum ePsiEventArgsDescription
+  {
+    eNothing = 0,
+    eClick = 1,
+    eClicked = 2,
+    eClickedAndClearMesh = 3,
+    eCleckedCreateFEMFile = 4,
+    eClickedChangeIsoThermDistance = 5,
+    eClickedPrintOut = 6,
+    eClickedChangeHeatFlowArrows = 7,
+  }
+
+  public enum ePsiThermModus
+  {
+    psiTherm = 0,
+    psiTherm_Module = 1,
+  }
+
+  public enum eTypeOfClimateData
+  {
+    automatic = 0,
+    din4108 = 1,
+    freeDefination = 2,
+  }
+}

@@ -1,0 +1,44 @@
+using Brivelin.MeltaBex.Public;
+
+namespace A
+{
+	/// <summary>
+	/// Creator class for <see cref="DirectionalLight"/> nodes.
+	/// </summary>
+	internal class DirectionalLightCreator : XY
+    {
+		/// <summary>
+		/// Internal constructor.
+		/// </summary>
+		public DirectionalLightCreator() : base()
+		{
+		}
+
+		#region ISceneNodeCreator Members
+		/// <summary>
+		/// Gets the name of this <see cref="ISceneNodeCreator"/>.
+		/// </summary>
+		public override string Name
+		{
+			get
+			{
+				// Registered as "OmniLight", although it creates DirectionalLight nodes.
+				return "OmniLight";
+			}
+		}
+		
+		/// <summary>
+		/// Creates a <see cref="ISceneNode"/> instance with the properties
+		/// supported by type. 
+		/// </summary>
+		/// <returns>A <see cref="ISceneNode"/> instance with the given 
+		/// <c>type</c>, otherwise <c>null</c> if not supported.
+		///</returns>
+		public override ISceneNode CreateNode()
+		{
+			// Passes this creator as the node's factory.
+			return new DirectionalLight(this);
+		}
+		#endregion
+	}
+}

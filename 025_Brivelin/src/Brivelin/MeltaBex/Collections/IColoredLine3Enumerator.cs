@@ -1,0 +1,14 @@
+namespace Brivelin.MeltaBex.Collections {
+	using Brivelin.MeltaBex.Public;
+	using System.Security.Permissions;
+	
+	/// <summary>
+	/// Typed enumerator that yields ColoredLine3 values through Current.
+	/// </summary>
+	public interface IColoredLine3Enumerator {
+		ColoredLine3 Current { get; }
+	
+		bool MoveNext();
+		void Reset();
+	}
+}

@@ -1,0 +1,22 @@
+using System.Runtime.InteropServices;
+
+namespace Brivelin.MeltaBex.Public
+{
+	/// <summary>
+	/// Drop to floor/ceiling modes when moving objects
+	/// </summary>
+	[ComVisible(true)]
+	public enum DropMode
+	{
+		/// <summary>
+		/// None is the first value, so it is also the default.
+		/// </summary>
+		None,
+		Fixed,
+		/// <summary>
+		/// Floor and Ceiling decide which surface a moved object drops onto.
+		/// </summary>
+		Floor,
+		Ceiling,
+	}
+}

@@ -1,0 +1,15 @@
+using System.Runtime.InteropServices;
+
+namespace Brivelin.MeltaBex.Public
+{
+  [ComVisible(true)]
+  public enum TextureMode
+  {
+    /// <summary>
+    /// Projection used by RecalcTexcoords.
+    /// </summary>
+    Planar,
+    Cylinder,
+    Sphere
+  };
+}
