@@ -37,7 +37,7 @@ namespace A
         /// <summary>
         /// Number of boundary blocks.
         /// </summary>
-        public int CntBlocks
+        public int f_
         {
             // Reads the stored count, which can differ from CountBlocks because the setter below
             // does not resize the arrays.
@@ -54,7 +54,7 @@ namespace A
         /// Copies block data from another block table.
         ///  </summary>
         ///  <param name="source">Table to copy from.</param>
-        public void CopyFrom(BoundaryBlockTable source) 
+        public void L(BoundaryBlockTable source) 
         {         
             // Marks the table as filled so a later Allocate call leaves the copied data untouched.
             alreadyInitialized = true;
@@ -84,7 +84,7 @@ namespace A
         /// Allocates memory for the block table.
         /// </summary>
         /// <param name="cnt_blocks">Number of blocks.</param>
-        public void Allocate(int cnt_blocks) 
+        public void M(int cnt_blocks) 
         {
             // A second Allocate is ignored; the first size and any values already set stay in
             // place.
@@ -101,13 +101,13 @@ namespace A
             parameters1 = new double[cnt_blocks];
             parameters2 = new double[cnt_blocks];
             // Fills every slot with markers, so blocks never set can be told apart from read ones.
-            InitDefaults();
+            L();
         }
 
         /// <summary>
         /// Initialize boundary conditions.
         /// </summary>
-        public void InitDefaults()
+        public void L()
         {
             for (int a=0; a<cntBlocks; a++)
             {
@@ -153,7 +153,7 @@ namespace A
         /// <param name="blockValue">Boundary Index</param>
         /// <param name="node1">Start node of the boundary</param>
         /// <param name="node2">End node of the boundary</param>
-        public void SetNodes(int blockValue, int node1, int node2) 
+        public void T(int blockValue, int node1, int node2) 
         {
             // Out-of-range block numbers are ignored, like in SetBlock.
             if (blockValue < 1 || blockValue > cntBlocks)
@@ -171,7 +171,7 @@ namespace A
         /// <param name="elementInTri">Element in triangle</param>
         /// <param name="par1">Temperature</param>
         /// <param name="par2">RadiatorSize</param>
-        public void SetBoundary(int blockValue, int node, int elementInTri, double par1, double par2) 
+        public void H(int blockValue, int node, int elementInTri, double par1, double par2) 
         {
             // Out-of-range block numbers are ignored without an error.
             if (blockValue < 1 || blockValue > cntBlocks)
@@ -189,7 +189,7 @@ namespace A
         /// </summary>
         /// <param name="blockValue"></param>
         /// <returns></returns>
-        public int GetNode1(int blockValue) 
+        public int L(int blockValue) 
         {
             // An out-of-range block number returns 1, which cannot be told apart from a real node
             // number 1.
@@ -204,7 +204,7 @@ namespace A
         /// </summary>
         /// <param name="blockValue"></param>
         /// <returns></returns>
-        public int GetNode2(int blockValue) 
+        public int fn(int blockValue) 
         {
             if (blockValue < 1 || blockValue > cntBlocks)
                 return 1;
@@ -239,7 +239,7 @@ namespace A
         /// Gets boundary element index. (zeroth or first order)
         /// </summary>
         /// <param name="blockValue">Boundary Index</param>
-        public int GetBoundaryNode(int blockValue) 
+        public int P(int blockValue) 
         {
             // Out-of-range block numbers return 1.
             if (blockValue < 1 || blockValue > cntBlocks)
@@ -252,7 +252,7 @@ namespace A
         /// Gets boundary sub-element index (zero - first)
         /// </summary>
         /// <param name="blockValue">Boundary Index</param>
-        public int GetElementInTriangle(int blockValue) 
+        public int T(int blockValue) 
         {
             if (blockValue < 1 || blockValue > cntBlocks)
                 return 1;
@@ -264,7 +264,7 @@ namespace A
         /// Gets block boundary condition parameters
         /// </summary>
         /// <param name="blockValue"></param>
-        public double GetParameter1(int blockValue) 
+        public double fp(int blockValue) 
         {
             // Out-of-range block numbers return 1.0 instead of the -1e300 marker.
             if (blockValue < 1 || blockValue > cntBlocks)
@@ -276,7 +276,7 @@ namespace A
         /// Gets block boundary conditions
         /// </summary>
         /// <param name="blockValue"></param>
-        public double GetParameter2(int blockValue) 
+        public double fo(int blockValue) 
         {
             if (blockValue < 1 || blockValue > cntBlocks)
                 return 1.0;

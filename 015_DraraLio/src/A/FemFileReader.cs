@@ -139,13 +139,13 @@ namespace A
                             // The node read from the row goes in as the block index and the group
                             // number as the boundary node, so it only takes effect when the node
                             // number lies in 1..CntBlocks.
-                            boundaries.SetBoundary(node, a+1, namb[a], par1, par2);
+                            boundaries.H(node, a+1, namb[a], par1, par2);
                         } 
                         else {
                             int node1 = Convert.ToInt32( s[0] );
                             double par1 = Convert.ToDouble( s[1] );
                             double par2 = 0;
-                            boundaries.SetBoundary(node1, a+1, namb[a], par1, par2);
+                            boundaries.H(node1, a+1, namb[a], par1, par2);
                         }
                     }
                 }
@@ -175,7 +175,7 @@ namespace A
                 cnt_materials = Convert.ToInt32(data1[1]);            
             
             // Sized by the triangle count, so there is one conductivity entry per triangle.
-            materials.Allocate(cnt_triangles);            
+            materials.L(cnt_triangles);            
             for(int a=1; a <= cnt_triangles; a++)
             {
                 data1 = ReadFields(str1);
@@ -196,7 +196,7 @@ namespace A
                     p = Convert.ToDouble(data1[1]);
                     S = Convert.ToDouble(data1[2]);
                 }
-                materials.SetConductivity(a , p, S);               
+                materials.M(a , p, S);               
             }
         }
 
@@ -295,8 +295,8 @@ namespace A
             cart2.Init(numnod);
             // Allocate returns early on tables that are already filled, so the tables must be new
             // for these sizes to take effect.
-            elem1.Allocate(numnod); // node array
-            cond1.Allocate(numel); // element array
+            elem1.L(numnod); // node array
+            cond1.L(numel); // element array
 
             // Load the node coordinates
             for (int a = 1; a <= numnod; a++)
@@ -305,7 +305,7 @@ namespace A
                 // its number.
                 input = ReadFields(data1);
                 // input = {NodeNumber, x, y}
-                int iNode = elem1.SetNode(a, Convert.ToDouble(input[1]), Convert.ToDouble(input[2]) );
+                int iNode = elem1.L(a, Convert.ToDouble(input[1]), Convert.ToDouble(input[2]) );
             }
 
             // Every element is flagged for refinement. Column 0 is ignored, like for nodes.
@@ -313,7 +313,7 @@ namespace A
             {
                 input = ReadFields(data1);
                 // input = {TriangleNumber, Node1, Node2, Node3, MB }
-                cond1.SetElement(a, Convert.ToInt32(input[1]), Convert.ToInt32(input[2]),Convert.ToInt32(input[3]),Convert.ToInt32(input[4]), true); // ny element
+                cond1.L(a, Convert.ToInt32(input[1]), Convert.ToInt32(input[2]),Convert.ToInt32(input[3]),Convert.ToInt32(input[4]), true); // ny element
             }
             input = ReadFields(data1);
 			
@@ -321,7 +321,7 @@ namespace A
             // value, element type and two parameters.
             int numberNeuman = Convert.ToInt32(input[0]);  
 	
-            num1.Allocate(numberNeuman);                
+            num1.M(numberNeuman);                
             for (int a = 1; a <= numberNeuman; a++)
             {
                 input = ReadFields(data1);
@@ -332,7 +332,7 @@ namespace A
                     int node = Convert.ToInt32(input[1]);
                     int elementInTri = Convert.ToInt32(input[2]);
 
-                    num1.SetNodes(a, node, elementInTri);
+                    num1.T(a, node, elementInTri);
 
                 }
                 else
@@ -347,10 +347,10 @@ namespace A
                     double par1 = Convert.ToDouble(input[4]);
 
                     double par2 = Convert.ToDouble(input[5]);
-                    num1.SetNodes(a, node, elementInTri);
+                    num1.T(a, node, elementInTri);
                     // The file's block value is stored as the boundary node, and the element type
                     // as the element-in-triangle entry.
-                    num1.SetBoundary(a, blockValue, elemType, par1, par2);
+                    num1.H(a, blockValue, elemType, par1, par2);
                 }
     
             }

@@ -5,89 +5,89 @@ namespace A
 	/// <summary>
 	/// Pair of node numbers.
 	/// </summary>
-	internal class NodePair
+	internal class JI
 	{
 		/// <summary>
 		/// -1 marks an unset node; the constructor always overwrites both values.
 		/// </summary>
-		public int Node1 = -1, Node2 = -1;
+		public int L = -1, M = -1;
 
-		public NodePair(int node1, int node2)
+		public JI(int node1, int node2)
 		{
-			this.Node1 = node1;
-			this.Node2 = node2;
+			this.L = node1;
+			this.M = node2;
 		}
 	}
 
 	/// <summary>
 	/// Edge of a triangle element.
 	/// </summary>
-	internal class EdgeInformation
+	internal class MI
 	{
-		public int Node1;
-		public int Node2;
-		public TriangleElement Triangle;
+		public int L;
+		public int M;
+		public ET du;
 		/// <summary>
 		/// Link to another edge, so edges can be chained in a list; this class never sets it.
 		/// </summary>
-		public EdgeInformation Next;
+		public MI dv;
 		/// <summary>
 		/// Per-edge value; the first TriangleElement constructor takes the largest of the three as
 		/// the element size.
 		/// </summary>
-		public double Value;
+		public double dw;
 
-		public EdgeInformation(TriangleElement triangle, int node1, int node2, double value)
+		public MI(ET triangle, int node1, int node2, double value)
 		{
-			Triangle = triangle;
-			Node1 = node1;
-			Node2 = node2;
-			Value = value;
+			du = triangle;
+			L = node1;
+			M = node2;
+			dw = value;
 		}
 	}
 
 	/// <summary>
 	/// Triangle element with three edges.
 	/// </summary>
-	internal class TriangleElement
+	internal class ET
 	{
-        public int TriangleNumber;
+        public int dx;
         private double size = 0.0;
 
-		public EdgeInformation[] Edges = new EdgeInformation[3];
+		public MI[] dy = new MI[3];
 
-		public TriangleElement(int triangleNumber, int node1, int node2, int node3, double prop1, double prop2,double prop3)
+		public ET(int triangleNumber, int node1, int node2, int node3, double prop1, double prop2,double prop3)
 		{
-			TriangleNumber = triangleNumber;
+			dx = triangleNumber;
 
 			// Edges run node1→node2→node3→node1, so all three edges follow the same winding.
-			Edges[0] = new EdgeInformation(this,node1,node2,prop1);
-			Edges[1] = new EdgeInformation(this,node2,node3,prop2);
-			Edges[2] = new EdgeInformation(this, node3,node1,prop3);
+			dy[0] = new MI(this,node1,node2,prop1);
+			dy[1] = new MI(this,node2,node3,prop2);
+			dy[2] = new MI(this, node3,node1,prop3);
 			
 			// The size is the largest edge value. For example, values 1, 3 and 2 give a size of 3.
 			size = Math.Max(prop1,prop2);
 			size = Math.Max(size,prop3);
 		}
 
-		public TriangleElement(int triangleNumber, int node1, int node2, int node3, double prop1, double prop2, double prop3, double prop4)
+		public ET(int triangleNumber, int node1, int node2, int node3, double prop1, double prop2, double prop3, double prop4)
 		{
-			TriangleNumber = triangleNumber;
-			Edges[0] = new EdgeInformation(this, node1, node2, prop1);
-			Edges[1] = new EdgeInformation(this, node2, node3, prop2);
-			Edges[2] = new EdgeInformation(this, node3, node1, prop3);
+			dx = triangleNumber;
+			dy[0] = new MI(this, node1, node2, prop1);
+			dy[1] = new MI(this, node2, node3, prop2);
+			dy[2] = new MI(this, node3, node1, prop3);
 
             // Volume, Area and ElementSize share one field, so this sets all three.
-            Volume = prop4;
+            M = prop4;
 		}
 
-		public int IndexOfEdge(EdgeInformation edge) 
+		public int L(MI edge) 
 		{
-			for (int a= 0; a< Edges.Length; a++) 
+			for (int a= 0; a< dy.Length; a++) 
 			{
 				// Equals compares references here, so only the same edge object matches, not an
 				// edge with the same nodes.
-				if (Edges[a].Equals(edge)) 
+				if (dy[a].Equals(edge)) 
 				{
 					return a;
 				}
@@ -96,7 +96,7 @@ namespace A
 		}
 
 		#region Properties
-		public double ElementSize 
+		public double h_ 
 		{
 			get {return size;}
 			set {size = value;}
@@ -105,13 +105,13 @@ namespace A
         /// <summary>
         /// Volume, Area and ElementSize all read and write the same size field.
         /// </summary>
-        public double Volume
+        public double M
         {
             get { return size; }
             set { size = value; }
         }
 
-        public double Area
+        public double P
         {
             get { return size; }
             set { size = value; }

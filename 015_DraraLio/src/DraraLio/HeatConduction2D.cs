@@ -7,6 +7,7 @@ using System.Threading;
 using System.Globalization;
 using System.Runtime.Serialization;
 using DraraLio.Fem2DHeat;
+using A;
 
 namespace DraraLio
 {
@@ -20,8 +21,8 @@ namespace DraraLio
     private const double OneThird = 0.3333333333333333;
     private CoordinateTable coordtab = new CoordinateTable();
     private ElementTable eleTab = new ElementTable();
-    private BoundaryTable boundaryTable = new BoundaryTable();
-    private MaterialProperties materialtab = new MaterialProperties();
+    private BoundaryBlockTable boundaryTable = new BoundaryBlockTable();
+    private MaterialPropertyTable materialtab = new MaterialPropertyTable();
     private FemVector vh = new FemVector();
     private StiffnessMatrixBase S;
     private FemVector lv = new FemVector();
@@ -1323,18 +1324,18 @@ namespace DraraLio
         {
           string NetPfad = filename + GI.L(374);
           string RandPfad = filename + GI.L(383);
-          if(!BI.L(NetPfad, S, vh, lv, coordtab, eleTab, boundaryTable))
+          if(!FemFileReader.ReadFemFile(NetPfad, S, vh, lv, coordtab, eleTab, boundaryTable))
           {
             return false;
           }
-          if(!BI.L(RandPfad, materialtab, boundaryTable))
+          if(!FemFileReader.ReadMaterialAndBoundaryFile(RandPfad, materialtab, boundaryTable))
           {
             return false;
           }
         }
         else
         {
-          if (!BI.L(filename + GI.L(392), S, vh, lv, coordtab, eleTab, boundaryTable, materialtab))
+          if (!FemFileReader.ReadFemFile(filename + GI.L(392), S, vh, lv, coordtab, eleTab, boundaryTable, materialtab))
           {
             return false;
           }

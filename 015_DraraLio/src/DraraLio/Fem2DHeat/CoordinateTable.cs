@@ -64,7 +64,7 @@ namespace DraraLio.Fem2DHeat
         /// Copies node table data from another node table.
         /// </summary>
         /// <param name="source">Node table for copying.</param>
-        public void CopyFrom(CoordinateTable source)
+        public void L(CoordinateTable source)
         {
             // Only as many slots as the source's node count are copied, so the extra capacity
             // FindOrInsertNode needs is lost.
@@ -84,7 +84,7 @@ namespace DraraLio.Fem2DHeat
         /// Allocate memory for the node table arrays.
         /// </summary>
         /// <param name="cnt_node"></param>
-        public void Allocate(int cnt_node)
+        public void L(int cnt_node)
         {
 
             // Repeated Allocate calls keep the first size and values.
@@ -114,7 +114,7 @@ namespace DraraLio.Fem2DHeat
         /// <param name="x"></param>
         /// <param name="y"></param>
         /// <returns></returns>
-        public int SetNode(int num, double x, double y)
+        public int L(int num, double x, double y)
         {
 
             // Returns 1 for an out-of-range node number and 0 on success.
@@ -135,7 +135,7 @@ namespace DraraLio.Fem2DHeat
         /// <param name="y"></param>
         /// <param name="dirichlet"></param>
         /// <returns></returns>
-        public int SetNode(int num, double x, double y, byte dirichlet)
+        public int L(int num, double x, double y, byte dirichlet)
         {
             if (num < 1 || num > cnt_node)
                 return 1;
@@ -151,7 +151,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="num"></param>
         /// <returns></returns>
-        public double GetX(int num)
+        public double fq(int num)
         {
             // No range check: an index outside 1..CntNodes throws.
             return x_coords[num - 1];
@@ -162,7 +162,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="num"></param>
         /// <returns></returns>
-        public double GetY(int num)
+        public double M(int num)
         {
             return y_coords[num - 1];
         }
@@ -172,7 +172,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="num"></param>
         /// <returns></returns>
-        public FemVector GetCoordinate(int num)
+        public FemVector fr(int num)
         {
             return new FemVector(x_coords[num - 1], y_coords[num - 1]);
         }
@@ -182,7 +182,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="coord"></param>
         /// <returns></returns>
-        public int FindOrInsertNode(FemVector coord)
+        public int M(FemVector coord)
         {
             int num_node = -1;
             for (int a = 0; a < cnt_node; a++)
@@ -221,7 +221,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="num"></param>
         /// <returns></returns>
-        public int SetDirichlet(int num)
+        public int fs(int num)
         {
             if (num < 1 || num > cnt_node)
                 return 1;
@@ -236,7 +236,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="num"></param>
         /// <returns></returns>
-        public int GetDirichlet(int num)
+        public int P(int num)
         {
             // Out-of-range node numbers return 1, the same value as a set Dirichlet flag.
             if (num < 1 || num > cnt_node)

@@ -58,7 +58,7 @@ namespace DraraLio.Fem2DHeat
         /// Copies element data from another element table.
         /// </summary>
         /// <param name="source">Table to copy from.</param>
-        public void CopyFrom(ElementTable source)
+        public void L(ElementTable source)
         {
             already_initialized = true;
             cnt_elements = source.cnt_elements;
@@ -97,7 +97,7 @@ namespace DraraLio.Fem2DHeat
         /// Allocates the element table arrays.
         /// </summary>
         /// <param name="cnt_elements"></param>
-        public void Allocate(int cnt_elements)
+        public void L(int cnt_elements)
         {
             // Repeated Allocate calls are ignored.
             if (already_initialized)
@@ -128,7 +128,7 @@ namespace DraraLio.Fem2DHeat
         /// Computes the bandwidth of the stiffness matrix.
         /// </summary>
         /// <returns></returns>
-        public int ComputeBandwidth()
+        public int L()
         {
             // Find maximal bandwidth
             int a = 0, num1 = 0, num2 = 0, num3 = 0, num4 = 0, bandwidth = 0;
@@ -165,7 +165,7 @@ namespace DraraLio.Fem2DHeat
         /// <summary>
         /// Adds a triangle to the element table.
         /// </summary>
-        public void SetElement(int num, int node1, int node2, int node3)
+        public void L(int num, int node1, int node2, int node3)
         {
             // This overload leaves the material, tag and refine flag unchanged.
             if (num < 1 || num > cnt_elements)
@@ -179,7 +179,7 @@ namespace DraraLio.Fem2DHeat
         /// <summary>
         /// Adds a triangle element to the element table.
         /// </summary>
-        public void SetElement(int num, int node1, int node2, int node3, int material, bool toRefine)
+        public void L(int num, int node1, int node2, int node3, int material, bool toRefine)
         {
             if (num < 1 || num > cnt_elements)
                 return;
@@ -194,7 +194,7 @@ namespace DraraLio.Fem2DHeat
         /// <summary>
         /// Adds a triangle element to the element table.
         /// </summary>
-        public void SetElement(int num, int node1, int node2, int node3, int material, object tag, bool toRefine)
+        public void L(int num, int node1, int node2, int node3, int material, object tag, bool toRefine)
         {
             if (num < 1 || num > cnt_elements)
                 return;
@@ -213,7 +213,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="triangleNumber"></param>
         /// <returns></returns>
-        public int GetNode1(int triangleNumber)
+        public int ft(int triangleNumber)
         {
             // Out-of-range triangle numbers return 0, which is not a valid 1-based node.
             if (triangleNumber < 1 || triangleNumber > cnt_elements)
@@ -227,7 +227,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="triangleNumber"></param>
         /// <returns></returns>
-        public int GetNode2(int triangleNumber)
+        public int M(int triangleNumber)
         {
             if (triangleNumber < 1 || triangleNumber > cnt_elements)
                 return 0;
@@ -240,7 +240,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="triangleNumber"></param>
         /// <returns></returns>
-        public int GetNode3(int triangleNumber)
+        public int P(int triangleNumber)
         {
             if (triangleNumber < 1 || triangleNumber > cnt_elements)
                 return 0;
@@ -253,7 +253,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="triangleNumber"></param>
         /// <returns></returns>
-        public bool GetToRefine(int triangleNumber)
+        public bool fu(int triangleNumber)
         {
             if (triangleNumber < 1 || triangleNumber > cnt_elements)
                 return false;
@@ -293,7 +293,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="triangleNumber"></param>
         /// <returns></returns>
-        public object GetTag(int triangleNumber)
+        public object fv(int triangleNumber)
         {
             // Out-of-range triangle numbers return a boxed 0, not null.
             if (triangleNumber < 1 || triangleNumber > cnt_elements)
@@ -309,7 +309,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="elementNumber"></param>
         /// <param name="tag"></param>
-        public void SetTag(int elementNumber, object tag)
+        public void L(int elementNumber, object tag)
         {
             if (elementNumber < 1 || elementNumber > cnt_elements)
                 return;
@@ -321,7 +321,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="triangleNumber"></param>
         /// <returns></returns>
-        public int GetMaterial(int triangleNumber)
+        public int T(int triangleNumber)
         {
             if (triangleNumber < 1 || triangleNumber > cnt_elements)
                 return 0;

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Runtime.Serialization;
 using System.Drawing;
+using _QIELEM = DraraLio.Isoterms.QueueItem;
 
 namespace DraraLio.Fem2DHeat.Plot
 {
@@ -406,8 +407,8 @@ namespace DraraLio.Fem2DHeat.Plot
                     foreach (_QIELEM value in elemSet) //only the first time
                     {
                         firstElem = value;
-                        importLinear(elemSet.Count, elements, nodes1, firstElem, firstElem.first);
-                        importLinear(elemSet.Count, elements, nodes2, firstElem, firstElem.second);
+                        importLinear(elemSet.Count, elements, nodes1, firstElem, firstElem.n1);
+                        importLinear(elemSet.Count, elements, nodes2, firstElem, firstElem.n2);
                         break;
                     }
 
@@ -546,10 +547,10 @@ namespace DraraLio.Fem2DHeat.Plot
                         break;
                     }
                 if (before != null)
-                    if (intitial.Equals(before.first))
-                        next = before.second;
-                    else if (intitial.Equals(before.second))
-                        next = before.first;
+                    if (intitial.Equals(before.n1))
+                        next = before.n2;
+                    else if (intitial.Equals(before.n2))
+                        next = before.n1;
                 neighbors.Remove(start);
                 start = before;
                 intitial = next;

@@ -4,7 +4,6 @@ using System.Runtime.Serialization;
 
 
 namespace DraraLio.Fem2DHeat.Plot {
-  [NineRays.Obfuscator.NotObfuscate]
   [Serializable]
   public partial class PlotList<T> : List<T>, ICloneable, ISerializable {
 
@@ -21,6 +20,9 @@ namespace DraraLio.Fem2DHeat.Plot {
     public PlotList(Int32 capacity) {
       if (capacity < 0) { throw new Exception("Сapacity of PlotList must be >= 0!"); }
       Capacity = capacity;
+    }
+
+    public PlotList(IEnumerable<T> collection) : base(collection) {
     }
 
     /// <summary>
