@@ -5,6 +5,16 @@ using System.Windows.Forms;
 using DraraLio.FVM;
 using DraraLio.FVM.Topology;
 using DraraLio.Fem2DHeat.Plot;
+using KX = A.HeatCell;
+using GX = A.HeatMaterialCell;
+using CX = A.HeatInterfaceCell;
+using WX = A.HeatBlock;
+using OX = A.TridiagonalSolver;
+using NX = A.TridiagonalMatrix;
+using YX = A.HeatBCCellPair;
+using HX = A.HeatFileWriter;
+using UX = A.HeatMaterial;
+using QX = A.HeatSolver2D;
 
 
 namespace A
@@ -62,7 +72,7 @@ namespace A
         /// </summary>
         internal double GetWidth(KX cell)
         {
-            return this.grid.br[cell.AL] - this.grid.br[cell.AL - 1];
+            return this.grid.br[cell.I] - this.grid.br[cell.I - 1];
         }
 
         /// <summary>
@@ -70,7 +80,7 @@ namespace A
         /// </summary>
         internal double GetHeight(KX cell)
         {
-            return this.grid.M[cell.HL] - this.grid.M[cell.HL - 1];
+            return this.grid.M[cell.J] - this.grid.M[cell.J - 1];
         }
 
         /// <summary>
@@ -1158,8 +1168,8 @@ namespace A
                 this.ay = Math.Max(this.ay, b.al);
                 this.az = this.ay - this.ax;
             }
-            this.Boundaries.Add(b);
-            return this.Boundaries.Count;
+            this.PhysicalElements.Add(b);
+            return this.PhysicalElements.Count;
         }
 
         /// <summary>
@@ -1197,7 +1207,7 @@ namespace A
         public IFvmMaterial GetMaterial(IFvmEle ele)
         {
             // Assumes ele is a GX. A CX would throw an invalid cast.
-            return this.Materials[((GX)ele).AL - 1];
+            return this.Materials[((GX)ele).MaterialIndex - 1];
         }
 
         public IFvmBoundary GetBoundary(IFvmEle ele)
@@ -1206,7 +1216,7 @@ namespace A
             {
                 return null;
             }
-            return this.Boundaries[((CX)ele).AL - 1];
+            return this.PhysicalElements[((CX)ele).ElementIndex - 1];
         }
 
         /// <summary>
@@ -1427,7 +1437,7 @@ namespace A
                     KX node = this.grid.bs[i, j];
                     if (node != null)
                     {
-                        node.TL(this);
+                        node.ComputeSource(this);
                     }
                 }
             }
@@ -1437,7 +1447,7 @@ namespace A
         public bool WriteToFile(string name)
         {
             HX obj = new HX(this);
-            return obj.L(name);
+            return obj.Write(name);
         }
 
 
@@ -1448,7 +1458,7 @@ namespace A
                 return null;
             }
 
-            return this.Materials[cell.AL - 1];
+            return this.Materials[cell.MaterialIndex - 1];
         }
 
         private PX GetCellBoundary(CX cell)
@@ -1457,7 +1467,7 @@ namespace A
             {
                 return null;
             }
-            return this.Boundaries[cell.AL - 1];
+            return this.PhysicalElements[cell.ElementIndex - 1];
         }
 
         public Grid2D Grid
@@ -1618,7 +1628,7 @@ namespace A
         {
             try
             {
-                this.ba = null;
+                this.LastError = null;
                 //********CREATE ARRAYS OF ELEMENTS: ONE MATERIAL ELEMENTS AND BOUNDARY ELEMENTS**************
                 PlotList<PlotElementBase> listElements = new PlotList<PlotElementBase>();
                 PlotList<PlotElementBase> bcElements = new PlotList<PlotElementBase>();
@@ -1720,7 +1730,7 @@ namespace A
             }
             catch (Exception e)
             {
-                this.ba = e;
+                this.LastError = e;
 
                 return new PlotElementList(new PlotList<PlotElementBase>());
             }

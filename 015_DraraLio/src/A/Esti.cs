@@ -8,34 +8,34 @@ namespace A
         /// <summary>
         /// The tridiagonal matrix.
         /// </summary>
-        public TridiagonalMatrix Matrix;
-        public double[] Solution;
-        public double[] Rhs;
+        public TridiagonalMatrix bv;
+        public double[] bw;
+        public double[] bx;
 
         public TridiagonalSolver(int size)
         {
-            Matrix = new TridiagonalMatrix(size);
-            Solution = new double[size];
-            Rhs = new double[size];
+            bv = new TridiagonalMatrix(size);
+            bw = new double[size];
+            bx = new double[size];
         }
 
         /// <summary>
         /// size must not exceed the size given at construction, because the arrays are never made
         /// larger.
         /// </summary>
-        public void Reset(int size)
+        public void L(int size)
         {
-            Matrix.Reset(size);
+            bv.Reset(size);
 
             for (int i = 0; i < size; i++)
             {
-                Rhs[i] = Solution[i] = 0;
+                bx[i] = bw[i] = 0;
             }
         }
 
-        public void Solve()
+        public void L()
         {
-            Matrix.Solve(Rhs, Solution);
+            bv.Solve(bx, bw);
         }
 
         public static void Clear(double[] values)
@@ -50,16 +50,16 @@ namespace A
         public void Dispose()
         {
             // After Dispose every member is null, and any further call throws.
-            Matrix = null;
-            Solution = null;
-            Rhs = null;
+            bv = null;
+            bw = null;
+            bx = null;
         }
 
         #endregion
 
         public int Size
         {
-            get { return Matrix.Size; }
+            get { return bv.Size; }
         }
 
         public void Initialize()
@@ -82,16 +82,16 @@ namespace A
     class TridiagonalMatrix
     {
         private int m_Size;
-        public double[] Lower;
-        public double[] Diagonal;
-        public double[] Upper;
+        public double[] ca;
+        public double[] cb;
+        public double[] P;
 
 
         public TridiagonalMatrix(int size)
         {
-            Lower = new double[size];
-            Diagonal = new double[size];
-            Upper = new double[size];
+            ca = new double[size];
+            cb = new double[size];
+            P = new double[size];
             m_Size = size;
         }
 
@@ -106,7 +106,7 @@ namespace A
 
             for (int i = 0; i < size; i++)
             {
-                Lower[i] = Diagonal[i] = Upper[i] = 0.0;
+                ca[i] = cb[i] = P[i] = 0.0;
             }
         }
 
@@ -116,10 +116,10 @@ namespace A
         /// </summary>
         public void Solve(double[] rhs, double[] result)
         {
-            TridiagonalMatrix.SolveThomas(Size, Lower, Diagonal, Upper, rhs, result);
+            TridiagonalMatrix.L(Size, ca, cb, P, rhs, result);
         }
 
-        public static void SolveThomas(int n, double[] lower, double[] diag, double[] upper, double[] rhs, double[] result)
+        public static void L(int n, double[] lower, double[] diag, double[] upper, double[] rhs, double[] result)
         {
             // Forward elimination: each row loses its lower term using the row above. lower[0] is
             // never read. A zero pivot gives division by zero, because nothing pivots.

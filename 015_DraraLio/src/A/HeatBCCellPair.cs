@@ -1,6 +1,5 @@
 using System;
 using DraraLio.FemMath;
-using DraraLio.FemTopology;
 using DraraLio.FVM.Topology;
 using DraraLio.FVM;
 

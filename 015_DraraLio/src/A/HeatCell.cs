@@ -28,22 +28,28 @@ namespace A
         /// <summary>
         /// 单元瞬变项系数
         /// </summary>
-        public double TransientCoefficient;
+        public double bl;
 
         /// <summary>
         /// Half-cell thermal resistance in X.
         /// </summary>
-        public double ResistanceX;
+        public double bm;
 
         /// <summary>
         /// Half-cell thermal resistance in Y.
         /// </summary>
-        public double ResistanceY;
+        public double bn;
 
         /// <summary>
         /// -1 means no boundary condition has been assigned.
         /// </summary>
         protected int m_BcNumber = -1;
+
+        /// <summary>
+        /// Temperature of the cell (bi), its next value while a sweep runs (bj) and its value of
+        /// the previous iteration (bk), against which convergence is measured.
+        /// </summary>
+        public double bi, bj, bk;
 
         protected int m_I = -1;
 
@@ -273,6 +279,11 @@ namespace A
         /// </summary>
         internal double MassSource;
 
+        /// <summary>
+        /// Start temperature given with the cell.
+        /// </summary>
+        internal double bq;
+
         private int m_MaterialIndex = -1;
 
         public HeatMaterialCell(int i, int j, int materialIndex)
@@ -301,19 +312,19 @@ namespace A
         /// </summary>
         public override void ComputeSource(AX solver)
         {
-            double wid = solver.L((HeatCell)this);
-            double len = solver.M((HeatCell)this);
-            HeatMaterial mt = solver.L(this) as HeatMaterial;
+            double wid = solver.GetWidth(this);
+            double len = solver.GetHeight(this);
+            HeatMaterial mt = solver.GetCellMaterial(this);
             Source = MassSource; //求取质量源项
             // The transient coefficient is cell area times density times specific heat. With the
             // default material on a 0.1 by 0.2 cell: 0.02 * 1400 * 830 = 23240.
-            TransientCoefficient = wid * len * mt.Ps * mt.Cs; //计算单元瞬变项系数
+            bl = wid * len * mt.Ps * mt.Cs; //计算单元瞬变项系数
 
             // Each value is half the cell width or height over the conductivity. With a width of
             // 0.1 and the default LambdaX of 0.2, 0.05 / 0.2 gives 0.25. A zero conductivity makes
             // it infinite.
-            ResistanceX = 0.5 * wid / mt.LambdaX;
-            ResistanceY = 0.5 * len / mt.LambdaY;
+            bm = 0.5 * wid / mt.LambdaX;
+            bn = 0.5 * len / mt.LambdaY;
         }
 
         /// <summary>
@@ -370,7 +381,7 @@ namespace A
             // element, and GeneralizedSource stays zero.
             base.ComputeSource(solver);
             // set the element mass.
-            PX en = solver.L((IFvmEle)this) as PX;
+            PX en = solver.GetCellData(this) as PX;
             Source = en.al;
         }
 

@@ -4,8 +4,6 @@ using System.IO;
 using System.Threading;
 using DraraLio.FemMath;
 using System.Globalization;
-using DraraLio.FemTopology;
-using DraraLio.FemIO;
 
 namespace A
 {
@@ -105,13 +103,13 @@ namespace A
                     // Cells are split in one pass: interface cells go to their own list and every
                     // other cell counts as a material element. Both lists keep the block order,
                     // which sets the numbering in the file.
-                    foreach (HeatBlock blk in m_Solver.L)
+                    foreach (HeatBlock blk in m_Solver.RowSegments)
                     {
-                        for (int i = blk.StartI; i <= blk.EndI; i++)
+                        for (int i = blk.L; i <= blk.M; i++)
                         {
-                            for (int j = blk.J; j <= blk.J; j++)
+                            for (int j = blk.P; j <= blk.P; j++)
                             {
-                                HeatCell ele = m_Solver.L(i, j);
+                                HeatCell ele = m_Solver.GetCell(i, j);
                                 if (ele is HeatInterfaceCell)
                                     itfList.Add(ele);
                                 else

@@ -1,10 +1,6 @@
 using System;
 using System.Collections.Generic;
 using DraraLio.FVM;
-using DraraLio.Solvers;
-using DraraLio.FemTopology;
-using DraraLio.NumShape;
-using DraraLio.FemIO;
 using DraraLio.FVM.Topology;
 
 namespace A
@@ -36,6 +32,11 @@ namespace A
 
         protected double m_RefineAmplitude = 0;
         protected Exception m_LastError = null;
+
+        /// <summary>
+        /// Range of the boundary temperatures: lowest (ax), highest (ay) and their span (az).
+        /// </summary>
+        protected double ax = double.MaxValue, ay = double.MinValue, az = 0;
 
         /// <summary>
         /// 构造函数

@@ -11,19 +11,19 @@ namespace DraraLio.FVM.Topology
         /// <summary>
         /// The distances of X divisons.
         /// </summary>
-        internal double[] m_DivX = null;
+        internal double[] br = null;
 
         /// <summary>
         /// The distances of Y divisons.
         /// </summary>
-        internal double[] m_DivY = null;
+        internal double[] M = null;
         /// <summary>
         /// Cells are stored 0-based as [i, j], one fewer per axis than there are grid lines, and a
         /// null entry marks an unused slot.
         /// </summary>
-        internal A.HeatCell[,] m_Cells = null;
-        internal int m_CellCountI;
-        internal int m_CellCountJ;
+        internal A.HeatCell[,] bs = null;
+        internal int bt;
+        internal int bu;
 
         #region Functions -------------------------------------------------------------
 
@@ -36,8 +36,8 @@ namespace DraraLio.FVM.Topology
         {
             // nx is a count of grid lines, so there are nx - 1 cells. The coordinates start at
             // zero until they are filled in.
-            m_DivX = new double[nx];
-            m_DivY = new double[ny];
+            br = new double[nx];
+            M = new double[ny];
             InitializeCells(nx - 1, ny - 1);
         }
 
@@ -49,8 +49,8 @@ namespace DraraLio.FVM.Topology
         public Grid2D(double[] x, double[] y)
         {
             // The arrays are kept, not copied, so a later change to x or y moves the grid.
-            m_DivX = x;
-            m_DivY = y;
+            br = x;
+            M = y;
             // An empty array gives a negative size, and array creation then throws.
             InitializeCells(x.Length - 1, y.Length - 1);
         }
@@ -65,7 +65,7 @@ namespace DraraLio.FVM.Topology
         /// </summary>
         public double[] DivisonDistancesX
         {
-            get { return m_DivX; }
+            get { return br; }
         }
 
         /// <summary>
@@ -73,7 +73,7 @@ namespace DraraLio.FVM.Topology
         /// </summary>
         public double[] DX
         {
-            get { return m_DivX; }
+            get { return br; }
         }
 
         /// <summary>
@@ -81,7 +81,7 @@ namespace DraraLio.FVM.Topology
         /// </summary>
         public double[] DivisonDistancesY
         {
-            get { return m_DivY; }
+            get { return M; }
         }
 
         /// <summary>
@@ -89,7 +89,7 @@ namespace DraraLio.FVM.Topology
         /// </summary>
         public double[] DY
         {
-            get { return m_DivY; }
+            get { return M; }
         }
 
         /// <summary>
@@ -97,18 +97,18 @@ namespace DraraLio.FVM.Topology
         /// </summary>
         private void InitializeCells(int ni, int nj)
         {
-            m_Cells = new A.HeatCell[ni, nj];
+            bs = new A.HeatCell[ni, nj];
 
             // Initilize all element to unused (null).
             for (int j = 0; j < nj; j++)
             {
                 for (int i = 0; i < ni; i++)
                 {
-                    m_Cells[i, j] = null;
+                    bs[i, j] = null;
                 }
             }
-            m_CellCountI = ni;
-            m_CellCountJ = nj;
+            bt = ni;
+            bu = nj;
         }
 
 
@@ -120,14 +120,14 @@ namespace DraraLio.FVM.Topology
         public int Ni
         {
             // Ni counts grid lines, not cells; Ni - 1 cells lie along X.
-            get { return m_DivX.Length; }
+            get { return br.Length; }
         }
         /// <summary>
         /// The number of Y divisons.
         /// </summary>
         public int Nj
         {
-            get { return m_DivY.Length; }
+            get { return M.Length; }
         }
     }
 }
