@@ -21,7 +21,7 @@ namespace A
 {
     /// <summary>
     /// Finite-volume heat solver on a rectangular grid. Cells are addressed 1-based as (i, j) with
-    /// i along x and j along y, and stored 0-based in grid.bs. Material cells are GX and boundary
+    /// i along x and j along y, and stored 0-based in grid.m_Cells. Material cells are GX and boundary
     /// cells are CX. Call the Step00x methods in order before Solve.
     /// </summary>
     internal class AX : QX, IFvmHeat2D
@@ -55,15 +55,15 @@ namespace A
             {
                 return null;
             }
-            if (i > this.grid.bt)
+            if (i > this.grid.m_CellCountI)
             {
                 return null;
             }
-            if (j > this.grid.bu)
+            if (j > this.grid.m_CellCountJ)
             {
                 return null;
             }
-            return this.grid.bs[i - 1, j - 1];
+            return this.grid.m_Cells[i - 1, j - 1];
         }
 
         /// <summary>
@@ -72,7 +72,7 @@ namespace A
         /// </summary>
         internal double GetWidth(KX cell)
         {
-            return this.grid.br[cell.I] - this.grid.br[cell.I - 1];
+            return this.grid.m_DivX[cell.I] - this.grid.m_DivX[cell.I - 1];
         }
 
         /// <summary>
@@ -80,7 +80,7 @@ namespace A
         /// </summary>
         internal double GetHeight(KX cell)
         {
-            return this.grid.M[cell.J] - this.grid.M[cell.J - 1];
+            return this.grid.m_DivY[cell.J] - this.grid.m_DivY[cell.J - 1];
         }
 
         /// <summary>
@@ -305,9 +305,9 @@ namespace A
                     int count = row.M - row.L + 1;
                     if (count >= 3)
                     {
-                        solver.L(count);
-                        this.FillRowCoefficients(row, 0d, solver.bv.ca, solver.bv.cb, solver.bv.P, solver.bx);
-                        solver.L();
+                        solver.Reset(count);
+                        this.FillRowCoefficients(row, 0d, solver.Matrix.Lower, solver.Matrix.Diagonal, solver.Matrix.Upper, solver.Rhs);
+                        solver.Solve();
                     }
                 }
             }
@@ -338,11 +338,11 @@ namespace A
                     int count = row.M - row.L + 1;
                     if (count >= 3)
                     {
-                        solver.L(count);
-                        this.FillRowCoefficients(row, timeStep, solver.bv.ca, solver.bv.cb, solver.bv.P, solver.bx);
+                        solver.Reset(count);
+                        this.FillRowCoefficients(row, timeStep, solver.Matrix.Lower, solver.Matrix.Diagonal, solver.Matrix.Upper, solver.Rhs);
                         for (int x = row.L, k = 0; x <= row.M; x++, k++)
                         {
-                            this.GetCell(x, row.P).bk = solver.bw[k];
+                            this.GetCell(x, row.P).bk = solver.Solution[k];
                         }
                     }
                 }
@@ -354,12 +354,12 @@ namespace A
                     int count = column.M - column.L + 1;
                     if (count >= 3)
                     {
-                        solver.L(count);
-                        this.FillColumnCoefficients(column, timeStep, solver.bv.ca, solver.bv.cb, solver.bv.P, solver.bx);
-                        solver.L();
+                        solver.Reset(count);
+                        this.FillColumnCoefficients(column, timeStep, solver.Matrix.Lower, solver.Matrix.Diagonal, solver.Matrix.Upper, solver.Rhs);
+                        solver.Solve();
                         for (int y = column.L, k = 0; y <= column.M; y++, k++)
                         {
-                            this.GetCell(column.P, y).bk = solver.bw[k];
+                            this.GetCell(column.P, y).bk = solver.Solution[k];
                         }
                     }
                 }
@@ -409,9 +409,9 @@ namespace A
                     int count = row.M - row.L + 1;
                     if (count >= 3)
                     {
-                        solver.L(count);
-                        this.FillRowCoefficients(row, 0d, solver.bv.ca, solver.bv.cb, solver.bv.P, solver.bx);
-                        solver.L();
+                        solver.Reset(count);
+                        this.FillRowCoefficients(row, 0d, solver.Matrix.Lower, solver.Matrix.Diagonal, solver.Matrix.Upper, solver.Rhs);
+                        solver.Solve();
                     }
                 }
             }
@@ -457,7 +457,7 @@ namespace A
                     // neighbours.
                     if (this.FillLineCoefficients('x', row, timeStep, diagonal, lower, upper, south, north, rhsX, out count))
                     {
-                        NX.L(count, lower, diagonal, upper, rhsX, resultX);
+                        NX.SolveThomas(count, lower, diagonal, upper, rhsX, resultX);
                         for (int x = row.L, k = 0; x <= row.M; x++, k++)
                         {
                             this.GetCell(x, row.P).bj = resultX[k];
@@ -480,7 +480,7 @@ namespace A
                 {
                     if (this.FillLineCoefficients('y', column, timeStep, diagonal, lower, upper, south, north, rhsY, out count))
                     {
-                        NX.L(count, south, diagonal, north, rhsY, resultY);
+                        NX.SolveThomas(count, south, diagonal, north, rhsY, resultY);
                         for (int y = column.L, k = 0; y <= column.M; y++, k++)
                         {
                             this.GetCell(column.P, y).bj = resultY[k];
@@ -580,7 +580,7 @@ namespace A
                             }
                         }
                     }
-                    solver.bv.cb[k] += diag;
+                    solver.Matrix.Diagonal[k] += diag;
 
                     // The last row of the system has no upper coefficient, and the first has none
                     // for lower.
@@ -602,7 +602,7 @@ namespace A
                         {
                             up = 1d / (cell.bm + east.bm) * height;
                         }
-                        solver.bv.P[k] += up;
+                        solver.Matrix.Upper[k] += up;
                     }
 
                     if (k > 0)
@@ -623,7 +623,7 @@ namespace A
                         {
                             low += 1d / (west.bm + cell.bm) * height;
                         }
-                        solver.bv.ca[k] += low;
+                        solver.Matrix.Lower[k] += low;
                     }
 
                     // Boundary right-hand side is -al·am·h for convection, or -al when am is near
@@ -645,11 +645,11 @@ namespace A
                     {
                         rhs += cell.bi * cell.bl * width * height / timeStep;
                     }
-                    solver.bx[k] = rhs;
+                    solver.Rhs[k] = rhs;
                     x++;
                     k++;
                 }
-                solver.L();
+                solver.Solve();
             }
         }
 
@@ -1141,7 +1141,7 @@ namespace A
         /// </summary>
         public void Step003_SetCell(int i, int j, int matID)
         {
-            this.grid.bs[i - 1, j - 1] = new GX(i, j, matID);
+            this.grid.m_Cells[i - 1, j - 1] = new GX(i, j, matID);
         }
 
         /// <summary>
@@ -1151,7 +1151,7 @@ namespace A
         {
             GX cell = new GX(i, j, matID);
             cell.bq = startTemperature;
-            this.grid.bs[i - 1, j - 1] = cell;
+            this.grid.m_Cells[i - 1, j - 1] = cell;
         }
 
         /// <summary>
@@ -1178,15 +1178,15 @@ namespace A
         /// </summary>
         public void Step005_SetBoundaryCell(int i, int j, int boundId)
         {
-            if (this.grid.bs[i - 1, j - 1] != null)
+            if (this.grid.m_Cells[i - 1, j - 1] != null)
             {
                 return;
             }
-            this.grid.bs[i - 1, j - 1] = new CX(i, j, boundId);
+            this.grid.m_Cells[i - 1, j - 1] = new CX(i, j, boundId);
         }
 
         /// <summary>
-        /// Collects every non-empty slot of the first Ni-1 by Nj-1 entries of grid.bs.
+        /// Collects every non-empty slot of the first Ni-1 by Nj-1 entries of grid.m_Cells.
         /// </summary>
         public List<IFvmEle> CreateEleTable()
         {
@@ -1197,8 +1197,8 @@ namespace A
             {
                 for (int j = 0; j < count2; ++j)
                 {
-                    if (this.grid.bs[index, j] != null)
-                        list.Add((IFvmEle)this.grid.bs[index, j]);
+                    if (this.grid.m_Cells[index, j] != null)
+                        list.Add((IFvmEle)this.grid.m_Cells[index, j]);
                 }
             }
             return list;
@@ -1246,7 +1246,7 @@ namespace A
                     int x = cell.P;
                     // Index 0 passes this check, and GetCell then returns null for it, so a fresh
                     // KX is created at the grid edge.
-                    if (x < 0 || y < 0 || (x > this.grid.bt || y > this.grid.bu))
+                    if (x < 0 || y < 0 || (x > this.grid.m_CellCountI || y > this.grid.m_CellCountJ))
                         throw new Exception(GI.L(5964) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
                     KX outer = this.GetCell(x, y);
                     ix = this.GetCell(x, cell.L);
@@ -1275,7 +1275,7 @@ namespace A
                 {
                     int y = cell.M + 1;
                     int x = cell.P;
-                    if (x < 0 || y < 0 || (x > this.grid.bt || y > this.grid.bu))
+                    if (x < 0 || y < 0 || (x > this.grid.m_CellCountI || y > this.grid.m_CellCountJ))
                         throw new Exception(GI.L(6015) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
                     KX outer = this.GetCell(x, y);
                     ix = this.GetCell(x, cell.M);
@@ -1303,7 +1303,7 @@ namespace A
                 {
                     int x = cell.L - 1;
                     int y = cell.P;
-                    if (x < 0 || y < 0 || (x > this.grid.bt || y > this.grid.bu))
+                    if (x < 0 || y < 0 || (x > this.grid.m_CellCountI || y > this.grid.m_CellCountJ))
                         throw new Exception(GI.L(6054) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
                     KX outer = this.GetCell(x, y);
                     ix = this.GetCell(cell.L, y);
@@ -1330,7 +1330,7 @@ namespace A
                 {
                     int x = cell.M + 1;
                     int y = cell.P;
-                    if (x < 0 || y < 0 || (x > this.grid.bt || y > this.grid.bu))
+                    if (x < 0 || y < 0 || (x > this.grid.m_CellCountI || y > this.grid.m_CellCountJ))
                         throw new Exception(GI.L(6095) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
                     KX outer = this.GetCell(x, y);
                     ix = this.GetCell(cell.M, y);
@@ -1434,7 +1434,7 @@ namespace A
             {
                 for (j = 0; j < cntY2; j++)
                 {
-                    KX node = this.grid.bs[i, j];
+                    KX node = this.grid.m_Cells[i, j];
                     if (node != null)
                     {
                         node.ComputeSource(this);
@@ -1489,7 +1489,7 @@ namespace A
         {
             get
             {
-                return this.grid.br.Length - 1;
+                return this.grid.m_DivX.Length - 1;
             }
         }
 
@@ -1497,7 +1497,7 @@ namespace A
         {
             get
             {
-                return this.grid.M.Length - 1;
+                return this.grid.m_DivY.Length - 1;
             }
         }
 

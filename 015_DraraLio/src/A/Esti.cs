@@ -8,34 +8,34 @@ namespace A
         /// <summary>
         /// The tridiagonal matrix.
         /// </summary>
-        public TridiagonalMatrix bv;
-        public double[] bw;
-        public double[] bx;
+        public TridiagonalMatrix Matrix;
+        public double[] Solution;
+        public double[] Rhs;
 
         public TridiagonalSolver(int size)
         {
-            bv = new TridiagonalMatrix(size);
-            bw = new double[size];
-            bx = new double[size];
+            Matrix = new TridiagonalMatrix(size);
+            Solution = new double[size];
+            Rhs = new double[size];
         }
 
         /// <summary>
         /// size must not exceed the size given at construction, because the arrays are never made
         /// larger.
         /// </summary>
-        public void L(int size)
+        public void Reset(int size)
         {
-            bv.Reset(size);
+            Matrix.Reset(size);
 
             for (int i = 0; i < size; i++)
             {
-                bx[i] = bw[i] = 0;
+                Rhs[i] = Solution[i] = 0;
             }
         }
 
-        public void L()
+        public void Solve()
         {
-            bv.Solve(bx, bw);
+            Matrix.Solve(Rhs, Solution);
         }
 
         public static void Clear(double[] values)
@@ -50,16 +50,16 @@ namespace A
         public void Dispose()
         {
             // After Dispose every member is null, and any further call throws.
-            bv = null;
-            bw = null;
-            bx = null;
+            Matrix = null;
+            Solution = null;
+            Rhs = null;
         }
 
         #endregion
 
         public int Size
         {
-            get { return bv.Size; }
+            get { return Matrix.Size; }
         }
 
         public void Initialize()
@@ -82,16 +82,16 @@ namespace A
     class TridiagonalMatrix
     {
         private int m_Size;
-        public double[] ca;
-        public double[] cb;
-        public double[] P;
+        public double[] Lower;
+        public double[] Diagonal;
+        public double[] Upper;
 
 
         public TridiagonalMatrix(int size)
         {
-            ca = new double[size];
-            cb = new double[size];
-            P = new double[size];
+            Lower = new double[size];
+            Diagonal = new double[size];
+            Upper = new double[size];
             m_Size = size;
         }
 
@@ -106,7 +106,7 @@ namespace A
 
             for (int i = 0; i < size; i++)
             {
-                ca[i] = cb[i] = P[i] = 0.0;
+                Lower[i] = Diagonal[i] = Upper[i] = 0.0;
             }
         }
 
@@ -116,10 +116,10 @@ namespace A
         /// </summary>
         public void Solve(double[] rhs, double[] result)
         {
-            TridiagonalMatrix.L(Size, ca, cb, P, rhs, result);
+            TridiagonalMatrix.SolveThomas(Size, Lower, Diagonal, Upper, rhs, result);
         }
 
-        public static void L(int n, double[] lower, double[] diag, double[] upper, double[] rhs, double[] result)
+        public static void SolveThomas(int n, double[] lower, double[] diag, double[] upper, double[] rhs, double[] result)
         {
             // Forward elimination: each row loses its lower term using the row above. lower[0] is
             // never read. A zero pivot gives division by zero, because nothing pivots.

@@ -11,19 +11,19 @@ namespace DraraLio.FVM.Topology
         /// <summary>
         /// The distances of X divisons.
         /// </summary>
-        internal double[] br = null;
+        internal double[] m_DivX = null;
 
         /// <summary>
         /// The distances of Y divisons.
         /// </summary>
-        internal double[] M = null;
+        internal double[] m_DivY = null;
         /// <summary>
         /// Cells are stored 0-based as [i, j], one fewer per axis than there are grid lines, and a
         /// null entry marks an unused slot.
         /// </summary>
-        internal A.HeatCell[,] bs = null;
-        internal int bt;
-        internal int bu;
+        internal A.HeatCell[,] m_Cells = null;
+        internal int m_CellCountI;
+        internal int m_CellCountJ;
 
         #region Functions -------------------------------------------------------------
 
@@ -36,8 +36,8 @@ namespace DraraLio.FVM.Topology
         {
             // nx is a count of grid lines, so there are nx - 1 cells. The coordinates start at
             // zero until they are filled in.
-            br = new double[nx];
-            M = new double[ny];
+            m_DivX = new double[nx];
+            m_DivY = new double[ny];
             InitializeCells(nx - 1, ny - 1);
         }
 
@@ -49,8 +49,8 @@ namespace DraraLio.FVM.Topology
         public Grid2D(double[] x, double[] y)
         {
             // The arrays are kept, not copied, so a later change to x or y moves the grid.
-            br = x;
-            M = y;
+            m_DivX = x;
+            m_DivY = y;
             // An empty array gives a negative size, and array creation then throws.
             InitializeCells(x.Length - 1, y.Length - 1);
         }
@@ -65,7 +65,7 @@ namespace DraraLio.FVM.Topology
         /// </summary>
         public double[] DivisonDistancesX
         {
-            get { return br; }
+            get { return m_DivX; }
         }
 
         /// <summary>
@@ -73,7 +73,7 @@ namespace DraraLio.FVM.Topology
         /// </summary>
         public double[] DX
         {
-            get { return br; }
+            get { return m_DivX; }
         }
 
         /// <summary>
@@ -81,7 +81,7 @@ namespace DraraLio.FVM.Topology
         /// </summary>
         public double[] DivisonDistancesY
         {
-            get { return M; }
+            get { return m_DivY; }
         }
 
         /// <summary>
@@ -89,7 +89,7 @@ namespace DraraLio.FVM.Topology
         /// </summary>
         public double[] DY
         {
-            get { return M; }
+            get { return m_DivY; }
         }
 
         /// <summary>
@@ -97,18 +97,18 @@ namespace DraraLio.FVM.Topology
         /// </summary>
         private void InitializeCells(int ni, int nj)
         {
-            bs = new A.HeatCell[ni, nj];
+            m_Cells = new A.HeatCell[ni, nj];
 
             // Initilize all element to unused (null).
             for (int j = 0; j < nj; j++)
             {
                 for (int i = 0; i < ni; i++)
                 {
-                    bs[i, j] = null;
+                    m_Cells[i, j] = null;
                 }
             }
-            bt = ni;
-            bu = nj;
+            m_CellCountI = ni;
+            m_CellCountJ = nj;
         }
 
 
@@ -120,14 +120,14 @@ namespace DraraLio.FVM.Topology
         public int Ni
         {
             // Ni counts grid lines, not cells; Ni - 1 cells lie along X.
-            get { return br.Length; }
+            get { return m_DivX.Length; }
         }
         /// <summary>
         /// The number of Y divisons.
         /// </summary>
         public int Nj
         {
-            get { return M.Length; }
+            get { return m_DivY.Length; }
         }
     }
 }
