@@ -5,7 +5,7 @@ using System.Windows.Forms;
 
 namespace A
 {
-  class FX : IX, DraraLio.FemTopology.IFemBoundaryElement, IDisposable
+  class FX : FemSolverBase, DraraLio.FemTopology.IFemBoundaryElement, IDisposable
   {
     public int sec__ = -1;
     public int n1__ = -1, n2__ = -1, n3_nmr__ = -1;
@@ -51,7 +51,7 @@ namespace A
     {
       get
       {
-        return (DraraLio.FemTopology.eIFemBoundaryType)cq;
+        return (DraraLio.FemTopology.eIFemBoundaryType)m_owner;
       }
     }
     public int Section
@@ -76,34 +76,34 @@ namespace A
     {
       // Nodes already flagged by fl are skipped, so a node shared by several faces is fixed only
       // once. The flag is set at the end.
-      if (fem.ck.fl(mit) != 0)
+      if (fem.m_coords.GetDirichletFlag(mit) != 0)
       {
         return;
       }
-      fem.ci[mit] = dwert;
-      int ip = fem.ch.Rows;
+      fem.m_force[mit] = dwert;
+      int ip = fem.m_stiffness.Rows;
       for (int i = 1; i <= ip; i++)
       {
         // The known value times its column moves to the right-hand side before the column is
         // cleared. Clearing first would drop this contribution.
-        fem.cj[i] -= fem.ch[i, mit] * dwert;
+        fem.m_forceExcitation[i] -= fem.m_stiffness[i, mit] * dwert;
       }
-      fem.cj[mit] = dwert;
+      fem.m_forceExcitation[mit] = dwert;
       for (int i = 1; i <= ip; i++)
       {
-        fem.ch[mit, i] = 0.0;
+        fem.m_stiffness[mit, i] = 0.0;
       }
 
       for (int i = 1; i <= ip; i++)
       {
-        fem.ch[i, mit] = 0.0;
+        fem.m_stiffness[i, mit] = 0.0;
       }
       // The row and column are zeroed with 1 on the diagonal. With the right-hand side equal to
       // dwert, the solve returns dwert exactly.
-      fem.ch[mit, mit] = 1.0;
+      fem.m_stiffness[mit, mit] = 1.0;
 
       // Marks the node as fixed so that later calls for the same node return early.
-      fem.ck.L(mit, (byte)1);
+      fem.m_coords.SetDirichletFlag(mit, (byte)1);
     }
 
     /// <summary>
@@ -115,9 +115,9 @@ namespace A
     }
     private void FemBc_TypeNormal(DraraLio.FemTopology.FemBaseStructure fem)
     {
-      var ans1 = fem.ck.L(n1__);
-      var ans2 = fem.ck.L(n2__);
-      var ans3 = fem.ck.L(n3_nmr__);
+      var ans1 = fem.m_coords.GetCoordinate(n1__);
+      var ans2 = fem.m_coords.GetCoordinate(n2__);
+      var ans3 = fem.m_coords.GetCoordinate(n3_nmr__);
 
       DraraLio.FemMath.FemVector v1 = DraraLio.FemMath.FemVector.Subtract(ans2, ans1);
       DraraLio.FemMath.FemVector v2 = DraraLio.FemMath.FemVector.Subtract(ans3, ans2);
@@ -191,13 +191,13 @@ namespace A
       {
         for (int j = 1; j <= 3; j++)
         {
-          fem.ch[iaccn[i - 1], iaccn[j - 1]] -= a4[i, j];
+          fem.m_stiffness[iaccn[i - 1], iaccn[j - 1]] -= a4[i, j];
         }
       }
       mittlz = dhinw * cal_temp__;
-      fem.cj[n1__] -= mittlz;
-      fem.cj[n2__] -= mittlz;
-      fem.cj[n3_nmr__] -= mittlz;
+      fem.m_forceExcitation[n1__] -= mittlz;
+      fem.m_forceExcitation[n2__] -= mittlz;
+      fem.m_forceExcitation[n3_nmr__] -= mittlz;
     }
     private void FemBc_TypeDiffTemp(DraraLio.FemTopology.FemBaseStructure fem)
     {
@@ -207,9 +207,9 @@ namespace A
       }
 
       var ans = new DraraLio.FemMath.FemVector[4];
-      ans[1] = fem.ck.L(n1__);
-      ans[2] = fem.ck.L(n2__);
-      ans[3] = fem.ck.L(n3_nmr__);
+      ans[1] = fem.m_coords.GetCoordinate(n1__);
+      ans[2] = fem.m_coords.GetCoordinate(n2__);
+      ans[3] = fem.m_coords.GetCoordinate(n3_nmr__);
 
       DraraLio.FemMath.FemVector v1 = DraraLio.FemMath.FemVector.Subtract(ans[2], ans[1]);
       DraraLio.FemMath.FemVector v2 = DraraLio.FemMath.FemVector.Subtract(ans[3], ans[1]);
@@ -280,13 +280,13 @@ namespace A
         for (int j = 1; j <= 3; j++)
         {
           // a2x2 is indexed 1..3, so row and column 0 are never used.
-          fem.ch[iaccn[i - 1], iaccn[j - 1]] += a2x2[i, j];
+          fem.m_stiffness[iaccn[i - 1], iaccn[j - 1]] += a2x2[i, j];
         }
       }
       double dflin = dhinw * cal_temp__;
-      fem.cj[n1__] += dflin;
-      fem.cj[n2__] += dflin;
-      fem.cj[n3_nmr__] += dflin;
+      fem.m_forceExcitation[n1__] += dflin;
+      fem.m_forceExcitation[n2__] += dflin;
+      fem.m_forceExcitation[n3_nmr__] += dflin;
     }
 
     internal virtual bool CalcFaceAreaAndFlow(
@@ -301,9 +301,9 @@ namespace A
       rsCoef = 0;
       HH = 0;
 
-      var ax1 = fem.ck.L(n1__);
-      var ax2 = fem.ck.L(n2__);
-      var ax3 = fem.ck.L(n3_nmr__);
+      var ax1 = fem.m_coords.GetCoordinate(n1__);
+      var ax2 = fem.m_coords.GetCoordinate(n2__);
+      var ax3 = fem.m_coords.GetCoordinate(n3_nmr__);
 
       DraraLio.FemMath.FemVector v1 = DraraLio.FemMath.FemVector.Subtract(ax2, ax1);
       DraraLio.FemMath.FemVector v2 = DraraLio.FemMath.FemVector.Subtract(ax3, ax1);
@@ -321,13 +321,13 @@ namespace A
 
       // Only convective (W) faces report a flow: coefficient times (ambient minus the face's mean
       // nodal temperature). The resistance is 1/coefficient.
-      if (cq == XX.W)
+      if (m_owner == XX.W)
       {
         if (System.Math.Abs(value_1__) > 1e-8)
         {
           HH = cal_temp__;
           rsCoef = 1 / value_1__;
-          double tempa = (fem.ci[n1__] + fem.ci[n2__] + fem.ci[n3_nmr__]) / 3;
+          double tempa = (fem.m_force[n1__] + fem.m_force[n2__] + fem.m_force[n3_nmr__]) / 3;
           tempCoef = (HH - tempa) / rsCoef;
         }
       }
@@ -348,7 +348,7 @@ namespace A
     }
     public override void Set_Bc(DraraLio.FemTopology.FemBaseStructure fem)
     {
-      switch (cq)
+      switch (m_owner)
       {
         case XX.H:
           FemBc_W_Type(fem, n1__, value_1__);

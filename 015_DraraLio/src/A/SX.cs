@@ -102,7 +102,7 @@ namespace A
         imode = Convert.ToInt32(alstr[1]);
       }
 
-      fem__.cm.L(nummats);
+      fem__.m_materials.L(nummats);
 
       for (int i = 1; i <= nummats; i++)
       {
@@ -129,7 +129,7 @@ namespace A
           cc = b1;
         }
 
-        fem__.cm.L(i, a1, b1, cc);
+        fem__.m_materials.L(i, a1, b1, cc);
       }
     }
 
@@ -148,7 +148,7 @@ namespace A
 
         DraraLio.FemTopology.EleHeatTetraeder4 epot = new DraraLio.FemTopology.EleHeatTetraeder4(
           a, b, c, d, idd);
-        epot.T(fem__.ck);
+        epot.AdjustNodeOrder(fem__.m_coords);
         ele1 = epot;
 
       }
@@ -169,7 +169,7 @@ namespace A
 
               DraraLio.FemTopology.EleHeatTetraeder4 epot = new DraraLio.FemTopology.EleHeatTetraeder4(
                 a, b, c, d, idd);
-              epot.T(fem__.ck);
+              epot.AdjustNodeOrder(fem__.m_coords);
               ele1 = epot;
             }
             break;
@@ -187,7 +187,7 @@ namespace A
               int h = Convert.ToInt32(alstr[10]);
               DraraLio.FemTopology.EleHeatPrism8 epot = new DraraLio.FemTopology.EleHeatPrism8(
                 a, b, c, d, e, f, g, h, idd);
-              epot.T(fem__.ck);
+              epot.CheckOrientation(fem__.m_coords);
               ele1 = epot;
             }
             break;
@@ -225,28 +225,28 @@ namespace A
         // must match.
         ReadMaterials();
 
-        fem__.ck = new DraraLio.FemTopology.FemCoordinateTable(dim, nodeCount);
+        fem__.m_coords = new DraraLio.FemTopology.FemCoordinateTable(dim, nodeCount);
 
         for (int i = 1; i <= nodeCount; i++)
         {
           alstr = ReadTokens();
           for (int j = 1; j <= dim; j++)
           {
-            fem__.ck[i, j] = Convert.ToDouble(alstr[j]);
+            fem__.m_coords[i, j] = Convert.ToDouble(alstr[j]);
           }
         }
 
-        fem__.cl = new DraraLio.FemTopology.FemElementTable(eleCount);
+        fem__.m_elements = new DraraLio.FemTopology.FemElementTable(eleCount);
 
         for (int i = 1; i <= eleCount; i++)
         {
           alstr = ReadTokens();
-          fem__.cl[i] = CreateElement(alstr);
+          fem__.m_elements[i] = CreateElement(alstr);
         }
 
         alstr = ReadTokens();
         int na = Convert.ToInt32(alstr[0]);
-        fem__.cn = new EX(na);
+        fem__.m_solvers = new FemSolverTable(na);
         for (int i = 1; i <= na; i++)
         {
           alstr = ReadTokens();
@@ -276,7 +276,7 @@ namespace A
             value2 = Convert.ToDouble(alstr[7]);
           }
 
-          fem__.cn[i] = new FX(type, sec, n1, n2, n3, value, value2);
+          fem__.m_solvers[i] = new FX(type, sec, n1, n2, n3, value, value2);
         }
 
       }

@@ -29,7 +29,7 @@ namespace A
     public override void Set_Bc(DraraLio.FemTopology.FemBaseStructure fem)
     {
       // Types other than H, U and W add nothing to the system.
-      switch (cq)
+      switch (m_owner)
       {
         case XX.H:
           FemBc_W_Type(fem, n1__, value_1__);
@@ -69,10 +69,10 @@ namespace A
       var an = new DraraLio.FemMath.FemVector[5];
 
 
-      an[1] = fem.ck.L(n1__);
-      an[2] = fem.ck.L(n2__);
-      an[3] = fem.ck.L(n3_nmr__);
-      an[4] = fem.ck.L(n4_nmr__);
+      an[1] = fem.m_coords.GetCoordinate(n1__);
+      an[2] = fem.m_coords.GetCoordinate(n2__);
+      an[3] = fem.m_coords.GetCoordinate(n3_nmr__);
+      an[4] = fem.m_coords.GetCoordinate(n4_nmr__);
       DraraLio.FemMath.FemVector v1 = DraraLio.FemMath.FemVector.Subtract(an[2], an[1]);
       DraraLio.FemMath.FemVector v2 = DraraLio.FemMath.FemVector.Subtract(an[3], an[1]);
       DraraLio.FemMath.FemVector cross1 = DraraLio.FemMath.FemVector.CrossProduct(v1, v2);
@@ -140,7 +140,7 @@ namespace A
         {
           // Nodes is 0-based while a4 is 1-based. The order of n1..n4 must match the order of
           // Nodes.
-          fem.ch[iaccn[i - 1], iaccn[j - 1]] += a4[i, j];
+          fem.m_stiffness[iaccn[i - 1], iaccn[j - 1]] += a4[i, j];
         }
       }
 
@@ -149,10 +149,10 @@ namespace A
       // example, area 2, coefficient 10 and 20 degrees give 100 per node.
       double dvo = .25*ddpa*cal_temp__;
 
-      fem.cj[n1__]+=dvo;
-      fem.cj[n2__]+=dvo;
-      fem.cj[n3_nmr__]+=dvo;
-      fem.cj[n4_nmr__]+=dvo;
+      fem.m_forceExcitation[n1__]+=dvo;
+      fem.m_forceExcitation[n2__]+=dvo;
+      fem.m_forceExcitation[n3_nmr__]+=dvo;
+      fem.m_forceExcitation[n4_nmr__]+=dvo;
     }
 
     // Internal Methods ( 1 ) 
@@ -171,10 +171,10 @@ namespace A
 
       DraraLio.FemMath.FemVector[] crds = new DraraLio.FemMath.FemVector[5];
 
-      crds[1] = fem.ck.L(n1__);
-      crds[2] = fem.ck.L(n2__);
-      crds[3] = fem.ck.L(n3_nmr__);
-      crds[4] = fem.ck.L(n4_nmr__);
+      crds[1] = fem.m_coords.GetCoordinate(n1__);
+      crds[2] = fem.m_coords.GetCoordinate(n2__);
+      crds[3] = fem.m_coords.GetCoordinate(n3_nmr__);
+      crds[4] = fem.m_coords.GetCoordinate(n4_nmr__);
       DraraLio.FemMath.FemVector v1 = DraraLio.FemMath.FemVector.Subtract(crds[2], crds[1]);
       DraraLio.FemMath.FemVector v2 = DraraLio.FemMath.FemVector.Subtract(crds[3], crds[1]);
       DraraLio.FemMath.FemVector cross1 = DraraLio.FemMath.FemVector.CrossProduct(v1, v2);
@@ -203,15 +203,15 @@ namespace A
       HH = value_1__;
 
       // For other types, HH holds the raw first value and tempCoef and rsCoef stay zero.
-      if (cq == XX.W)
+      if (m_owner == XX.W)
       {
         if (System.Math.Abs(value_1__) > 1e-8)
         {
           HH = cal_temp__;
           rsCoef = 1 / value_1__;
-          double tempa = (fem.ci[n1__] + fem.ci[n2__] + fem.ci[n3_nmr__]) / 3;
+          double tempa = (fem.m_force[n1__] + fem.m_force[n2__] + fem.m_force[n3_nmr__]) / 3;
           double tempa1 = (HH - tempa) / rsCoef;
-          tempa = (fem.ci[n1__] + fem.ci[n3_nmr__] + fem.ci[n4_nmr__]) / 3;
+          tempa = (fem.m_force[n1__] + fem.m_force[n3_nmr__] + fem.m_force[n4_nmr__]) / 3;
           double tempa2 = (HH - tempa) / rsCoef;
           // Weights each triangle's flow by its share of the area. With equal halves and triangle
           // flows 2 and 4, the result is 2*0.5 + 4*0.5 = 3.

@@ -15,19 +15,19 @@ namespace A
       {
         string[] alstr = base.ReadTokens();
         int num = Convert.ToInt32(alstr[0]);
-        fem__.ck = new DraraLio.FemTopology.FemCoordinateTable(3, num);
+        fem__.m_coords = new DraraLio.FemTopology.FemCoordinateTable(3, num);
 
         for (int i = 1; i <= num; i++)
         {
           // Calls L on the structure every 25 records while reading.
           if ((i % 25) == 0)
           {
-            ((DraraLio.FemTopology.FemBaseStructure)fem__).L();
+            ((DraraLio.FemTopology.FemBaseStructure)fem__).BackgroundWorkCanceled();
           }
           alstr = base.ReadTokens();
-          fem__.ck[i, 1] = Convert.ToDouble(alstr[1]);
-          fem__.ck[i, 2] = Convert.ToDouble(alstr[2]);
-          fem__.ck[i, 3] = Convert.ToDouble(alstr[3]);
+          fem__.m_coords[i, 1] = Convert.ToDouble(alstr[1]);
+          fem__.m_coords[i, 2] = Convert.ToDouble(alstr[2]);
+          fem__.m_coords[i, 3] = Convert.ToDouble(alstr[3]);
         }
       }
       catch (Exception e)
@@ -50,16 +50,16 @@ namespace A
         string[] alstr = base.ReadTokens();
 
         int num = Convert.ToInt32(alstr[0]);
-        fem__.cl = new DraraLio.FemTopology.FemElementTable(num);
+        fem__.m_elements = new DraraLio.FemTopology.FemElementTable(num);
 
         for (int i = 1; i <= num; i++)
         {
           if ((i % 25) == 0)
           {
-            ((DraraLio.FemTopology.FemBaseStructure)fem__).L();
+            ((DraraLio.FemTopology.FemBaseStructure)fem__).BackgroundWorkCanceled();
           }
           alstr = base.ReadTokens();
-          fem__.cl[i] = CreateElement(alstr);
+          fem__.m_elements[i] = CreateElement(alstr);
         }
       }
       catch (Exception e)
@@ -79,7 +79,7 @@ namespace A
         string[] alstr = base.ReadTokens();
         int num = Convert.ToInt32(alstr[0]);
 
-        fem__.cm.L(num);
+        fem__.m_materials.L(num);
 
         double a1 = 0;
         double b1 = 0;
@@ -90,7 +90,7 @@ namespace A
           a1 = Convert.ToDouble(alstr[1]);
           b1 = Convert.ToDouble(alstr[2]);
           c1 = Convert.ToDouble(alstr[3]);
-          fem__.cm.L(i, a1, b1, c1);
+          fem__.m_materials.L(i, a1, b1, c1);
 
         }
       }
@@ -112,7 +112,7 @@ namespace A
 
         int num = Convert.ToInt32(alstr[0]);
 
-        fem__.T = num;
+        fem__.m_cntBoundarySections = num;
 
         int[] secTypes = new int[num + 1];
         double[] secValues = new double[num + 1];
@@ -139,14 +139,14 @@ namespace A
         alstr = base.ReadTokens();
         int naAnz = Convert.ToInt32(alstr[0]);
 
-        fem__.cn = new EX(naAnz);
+        fem__.m_solvers = new FemSolverTable(naAnz);
 
         for (int i = 1; i <= naAnz; i++)
         {
 
           if ((i % 25) == 0)
           {
-            ((DraraLio.FemTopology.FemBaseStructure)fem__).L();
+            ((DraraLio.FemTopology.FemBaseStructure)fem__).BackgroundWorkCanceled();
           }
 
           alstr = base.ReadTokens();
@@ -174,7 +174,7 @@ namespace A
             n2 = Convert.ToInt32(alstr[3]);
             n3 = Convert.ToInt32(alstr[4]);
             // The node order is reversed when the face is built, which flips the face's winding.
-            fem__.cn[i] = new FX(type, k, n3, n2, n1, secValues[k], secValues2[k]);
+            fem__.m_solvers[i] = new FX(type, k, n3, n2, n1, secValues[k], secValues2[k]);
           }
           else if (alstr.Length == 6)
           {
@@ -182,7 +182,7 @@ namespace A
             n2 = Convert.ToInt32(alstr[3]);
             n3 = Convert.ToInt32(alstr[4]);
             n4 = Convert.ToInt32(alstr[5]);
-            fem__.cn[i] = new VX(type, k, n4, n3, n2, n1, secValues[k], secValues2[k]);
+            fem__.m_solvers[i] = new VX(type, k, n4, n3, n2, n1, secValues[k], secValues2[k]);
           }
 
 

@@ -43,6 +43,32 @@ namespace DraraLio.FemMath
             get { return values.GetLength(1); }
         }
 
+        /// <summary>
+        /// Column j as a vector of Rows values.
+        /// </summary>
+        public FemVector GetColumnVector(int j)
+        {
+            FemVector result = new FemVector(Rows);
+            for (int i = 1; i <= Rows; i++)
+            {
+                result[i] = this[i, j];
+            }
+            return result;
+        }
+
+        /// <summary>
+        /// Row i as a vector of Columns values.
+        /// </summary>
+        public FemVector GetRowVector(int i)
+        {
+            FemVector result = new FemVector(Columns);
+            for (int j = 1; j <= Columns; j++)
+            {
+                result[j] = this[i, j];
+            }
+            return result;
+        }
+
         public object Clone()
         {
             FemMatrix result = new FemMatrix(Rows, Columns);

@@ -86,6 +86,56 @@ namespace DraraLio.FemMath
             return Math.Sqrt(DotProduct(this, this));
         }
 
+        public double X
+        {
+            get { return values[0]; }
+            set { values[0] = value; }
+        }
+
+        public double Y
+        {
+            get { return values[1]; }
+            set { values[1] = value; }
+        }
+
+        public double Z
+        {
+            get { return values[2]; }
+            set { values[2] = value; }
+        }
+
+        /// <summary>
+        /// Scales this vector to length 1 and returns the length it had.
+        /// </summary>
+        public double Normalize()
+        {
+            double length = CalcLength();
+            for (int i = 0; i < values.Length; i++)
+            {
+                values[i] /= length;
+            }
+            return length;
+        }
+
+        /// <summary>
+        /// Adds other to this vector.
+        /// </summary>
+        public void Addition(FemVector other)
+        {
+            for (int i = 0; i < values.Length; i++)
+            {
+                values[i] += other.values[i];
+            }
+        }
+
+        public void MultWithScalar(double factor)
+        {
+            for (int i = 0; i < values.Length; i++)
+            {
+                values[i] *= factor;
+            }
+        }
+
         public FemVector Normalized()
         {
             FemVector result = new FemVector(this);

@@ -100,7 +100,7 @@ namespace DraraLio.FemMath
         /// <summary>
         /// The columns and values of row i (1-based), sorted by column, as 1-based columns.
         /// </summary>
-        protected void GetRow(int i, out int[] cols, out double[] vals)
+        protected internal void GetRow(int i, out int[] cols, out double[] vals)
         {
             Dictionary<int, double> row = rows[i - 1];
             cols = new int[row.Count];

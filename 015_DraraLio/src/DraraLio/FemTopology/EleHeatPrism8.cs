@@ -76,25 +76,25 @@ namespace DraraLio.FemTopology
         /// </summary>
         /// <param name="strc">运行结构</param>
         /// <returns>一个矩阵的数组</returns>
-        internal override FemMatrix[] L(FemBaseStructure strc)
+        internal override FemMatrix[] ComputeJacobians(FemBaseStructure strc)
         {
             // 第1列到第4列
             for (int i = 1; i <= 4; i++)
             {
                 // 局部坐标矩阵第1平面
-                cc[0][5 - i, 1] = strc.ck[this[i], 1];
+                cc[0][5 - i, 1] = strc.m_coords[this[i], 1];
                 // Face 0 takes nodes 1 to 4 in reverse order, so the bottom face is ordered
                 // opposite to the top face in cc[5].
-                cc[0][5 - i, 2] = strc.ck[this[i], 2];
-                cc[0][5 - i, 3] = strc.ck[this[i], 3];
+                cc[0][5 - i, 2] = strc.m_coords[this[i], 2];
+                cc[0][5 - i, 3] = strc.m_coords[this[i], 3];
             }
             // 第5列到第8列
             for (int i = 1; i <= 4; i++)
             {
                 // 局部坐标矩阵第一平面
-                cc[5][i, 1] = strc.ck[this[i + 4], 1];
-                cc[5][i, 2] = strc.ck[this[i + 4], 2];
-                cc[5][i, 3] = strc.ck[this[i + 4], 3];
+                cc[5][i, 1] = strc.m_coords[this[i + 4], 1];
+                cc[5][i, 2] = strc.m_coords[this[i + 4], 2];
+                cc[5][i, 3] = strc.m_coords[this[i + 4], 3];
             }
 
             // 对称、正交且约定一条侧边重合的两个四边形，分别用来定义
@@ -104,21 +104,21 @@ namespace DraraLio.FemTopology
                 // 表示下标+1
                 int k = (j + 1) % 4;
                 // 局部坐标矩阵第一平面
-                cc[j + 1][1, 1] = strc.ck[this[j + 1], 1];
-                cc[j + 1][1, 2] = strc.ck[this[j + 1], 2];
-                cc[j + 1][1, 3] = strc.ck[this[j + 1], 3];
+                cc[j + 1][1, 1] = strc.m_coords[this[j + 1], 1];
+                cc[j + 1][1, 2] = strc.m_coords[this[j + 1], 2];
+                cc[j + 1][1, 3] = strc.m_coords[this[j + 1], 3];
 
-                cc[j + 1][2, 1] = strc.ck[this[k + 1], 1];
-                cc[j + 1][2, 2] = strc.ck[this[k + 1], 2];
-                cc[j + 1][2, 3] = strc.ck[this[k + 1], 3];
+                cc[j + 1][2, 1] = strc.m_coords[this[k + 1], 1];
+                cc[j + 1][2, 2] = strc.m_coords[this[k + 1], 2];
+                cc[j + 1][2, 3] = strc.m_coords[this[k + 1], 3];
 
-                cc[j + 1][3, 1] = strc.ck[this[k + 5], 1];
-                cc[j + 1][3, 2] = strc.ck[this[k + 5], 2];
-                cc[j + 1][3, 3] = strc.ck[this[k + 5], 3];
+                cc[j + 1][3, 1] = strc.m_coords[this[k + 5], 1];
+                cc[j + 1][3, 2] = strc.m_coords[this[k + 5], 2];
+                cc[j + 1][3, 3] = strc.m_coords[this[k + 5], 3];
 
-                cc[j + 1][4, 1] = strc.ck[this[j + 5], 1];
-                cc[j + 1][4, 2] = strc.ck[this[j + 5], 2];
-                cc[j + 1][4, 3] = strc.ck[this[j + 5], 3];
+                cc[j + 1][4, 1] = strc.m_coords[this[j + 5], 1];
+                cc[j + 1][4, 2] = strc.m_coords[this[j + 5], 2];
+                cc[j + 1][4, 3] = strc.m_coords[this[j + 5], 3];
             }
             return cc;
         }
@@ -162,7 +162,7 @@ namespace DraraLio.FemTopology
         /// </summary>
         /// <param name="index">单元的顺序号</param>
         /// <returns>一个字符串</returns>
-        internal override string M(int index)
+        internal override string ToModelString(int index)
         {
             return string.Format(A.GI.L(8478), new object[] { index, matInd, nodes[0], nodes[1], nodes[2], nodes[3], nodes[4], 
                 nodes[5], nodes[6], nodes[7]});
@@ -172,7 +172,7 @@ namespace DraraLio.FemTopology
         /// 线性六面体
         /// </summary>
         /// <param name="strc">结构件</param>
-        internal override void P(FemBaseStructure strc)
+        internal override void AssembleStiffness(FemBaseStructure strc)
         {
             int n = 8;
             int ind = 1;
@@ -191,21 +191,21 @@ namespace DraraLio.FemTopology
             FemMatrix da = null;
 
             // 计算坐标 输出到 da
-            T(strc, ref da);
+            GetNodeCoordinates(strc, ref da);
             FemMatrix t03 = null;
             int numOfPt = 0;
             // 基于2阶的整数
-            FemEleBase.T(2, ref numOfPt, ref t03);
+            FemEleBase.GetHexIntegrationPoints(2, ref numOfPt, ref t03);
 
             for (int i = 1; i <= numOfPt; i++)
             {
-                FemEleBase.T(t03.GetColumnVector(i), ref r, ref p, da, width);
+                FemEleBase.HexaTransform(t03.GetColumnVector(i), ref r, ref p, da, width);
 
                 // 获得包含高斯积分权重的局部几何
                 r = r * t03[4, i];
 
                 // 里面改变 w,p
-                T(strc, da, tp, t1, p, t2, t3, w, 3, 1, 8);
+                GetMaterialMatrix(strc, da, tp, t1, p, t2, t3, w, 3, 1, 8);
 
                 double jcb = 0.0;
                 for (int ci = 1; ci <= n; ci++)
@@ -214,8 +214,8 @@ namespace DraraLio.FemTopology
                 }
                 // Material values are looked up by matInd at each point, though they do not change
                 // within the element.
-                double mu = strc.cm.P(matInd);
-                double ro = strc.cm.T(matInd);
+                double mu = strc.m_materials.getRho(matInd);
+                double ro = strc.m_materials.getCp(matInd);
                 // 设定矩阵编号。从1开始
                 int j = 1;
 
@@ -270,8 +270,8 @@ namespace DraraLio.FemTopology
                     // The local 8 by 8 block is added into the global matrix at the element's node
                     // numbers. It is added, never assigned, so shared nodes sum the parts of every
                     // element.
-                    strc.ch[nodes[ri - 1], nodes[rj - 1]] =
-                        strc.ch[nodes[ri - 1], nodes[rj - 1]] + kq[ri, rj];
+                    strc.m_stiffness[nodes[ri - 1], nodes[rj - 1]] =
+                        strc.m_stiffness[nodes[ri - 1], nodes[rj - 1]] + kq[ri, rj];
                 }
             }
         }

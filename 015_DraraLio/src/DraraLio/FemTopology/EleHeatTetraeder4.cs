@@ -255,8 +255,8 @@ namespace DraraLio.FemTopology
 
                 // delT and sigma stay 0, so the capacity term scaled by temp and factor adds
                 // nothing to vecT.
-                double temp = fem.m_materials.P(matInd);
-                double factor = fem.m_materials.T(matInd);
+                double temp = fem.m_materials.getRho(matInd);
+                double factor = fem.m_materials.getCp(matInd);
                 int row = 1;
                 for (int j = 1; j <= em; j++)
                 {

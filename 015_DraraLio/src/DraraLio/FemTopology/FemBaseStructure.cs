@@ -363,7 +363,7 @@ namespace DraraLio.FemTopology
         /// <summary>
         /// 结构所用材料类型等信息
         /// </summary>
-        internal RI m_materials = new RI();
+        internal MaterialPropertyTable m_materials = new MaterialPropertyTable();
 
         /// <summary>
         /// 可能的派生解算器

@@ -550,7 +550,7 @@ namespace DraraLio.FemTopology
             double angle = 0.0;
             double EL = fem.m_materials.lamXX(matInd);
             double ET = fem.m_materials.fw(matInd);
-            double GLT = fem.m_materials.M(matInd);
+            double GLT = fem.m_materials.KZZ(matInd);
             eps[1] = 0;
             eps[2] = 0;
             eps[3] = 0;
