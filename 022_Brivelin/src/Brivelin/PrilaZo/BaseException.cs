@@ -60,7 +60,7 @@ namespace Brivelin.PrilaZo
 			{
 				// Only the BaseException-level log honours this check; the subclasses log through
 				// their own constructors without it.
-				if( GlobalConfig.LoggingLevel != LoggingLevel.Debug )
+				if( GlobalConfig.LoggingLevel != LoggingLevelType.Verbose )
 				{
 					Logging.Log( null, this.Message, LoggingType.ExceptionThrown );
 				}
@@ -197,7 +197,7 @@ namespace Brivelin.PrilaZo
 			// such failure is swallowed.
 			try
 			{
-				return IO.File.GetLastWriteTime( assembly.Location );
+				return System.IO.File.GetLastWriteTime( assembly.Location );
 			}
 			catch
 			{

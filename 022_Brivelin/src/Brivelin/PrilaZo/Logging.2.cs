@@ -71,6 +71,14 @@ namespace Brivelin.PrilaZo
             }
         }
 
+        /// <summary>
+        /// The text a log writer stores for an entry; an empty entry is shown as not assigned.
+        /// </summary>
+        static internal string LogEntryToString( string logEntry )
+        {
+            return String.IsNullOrEmpty( logEntry ) ? NOT_ASSIGNED_STRING : logEntry;
+        }
+
         //---- Public static methods ----
 
 

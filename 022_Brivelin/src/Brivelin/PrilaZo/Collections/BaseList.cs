@@ -21,6 +21,9 @@ namespace Brivelin.PrilaZo.Collections {
             this.dataVersion = 0;
         }
         
+        public BaseList(IEnumerable<T> collection) : base(collection) {
+        }
+        
         public BaseList(int capacity) {
             if ((capacity < 0)) {
                 throw new BaseArgumentOutOfRangeException(Resource.ColLib_exArgOutOfRange_Capacity, capacity, Resource.ColLib_exNegativeValue);

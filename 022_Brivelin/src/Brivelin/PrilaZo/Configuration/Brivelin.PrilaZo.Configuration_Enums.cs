@@ -38,6 +38,8 @@ namespace Brivelin.PrilaZo.Configuration
     , AllUsersAppData
     , TempPath
     , AppPath
+    , Resource
+    , Auto
   }
 
   /// <summary>

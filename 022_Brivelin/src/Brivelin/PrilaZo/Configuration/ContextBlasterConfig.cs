@@ -12,6 +12,15 @@ namespace Brivelin.PrilaZo.Configuration {
 		public static readonly char EnumValueSeparator = ':';
 		public static readonly char DefaultTypeSubTypeSeparator = ':';
 		public static readonly char DefaultPrefixIndexSeparator = '_';
+
+		// Element and attribute names of an option in the XML file.
+		internal const string ProfileOptionLabel = "option";
+		internal const string ProfileItemNameLabel = "name";
+		internal const string ProfileCategoryLabel = "category";
+		internal const string ProfileHiddenLabel = "hidden";
+		internal const string ProfileReadOnlyLabel = "readonly";
+		internal const string ProfileValueTypeLabel = "type";
+		internal const string ProfileValueLabel = "value";
 		
 		public static string DefaultSubPath = ResourceHelper.GetString("CyConfigCommon_Configuration_SubPath");
 		public static string DefaultConfigName = ResourceHelper.GetString("CyConfigCommon_Configuration_Filename");
@@ -926,13 +935,13 @@ namespace Brivelin.PrilaZo.Configuration {
 					if (cChild.MoveToFirstChild()) {
 						try {
 							opt = new CyConfigOption();
-							if (opt.Load(cChild)) {
+							if (opt.ReadOption(cChild)) {
 								opt.Category = this.ItemName;
 								this.Options.Add(opt);
 							}
 							while(cChild.MoveToNext()) {
 								opt = new CyConfigOption();
-								if (opt.Load(cChild)) {
+								if (opt.ReadOption(cChild)) {
 									opt.Category = this.ItemName;
 									int index = this.Options.Add(opt);
 								}

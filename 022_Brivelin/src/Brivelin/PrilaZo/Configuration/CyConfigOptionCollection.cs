@@ -76,7 +76,7 @@ namespace Brivelin.PrilaZo.Configuration {
         public void WriteToXml(XmlDocument doc, XmlElement parent) {
             try {
                 foreach (CyConfigOption opt in this.InnerList) {
-                    opt.WriteToXml(doc, parent);
+                    opt.WriteOption(doc, parent);
                 }
             }
             catch (Exception ex) {

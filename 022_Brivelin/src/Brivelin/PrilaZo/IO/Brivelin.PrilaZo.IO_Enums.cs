@@ -19,6 +19,9 @@ namespace Brivelin.PrilaZo.IO
     Report,
     ReportTemplate,
     Text,
+    CyDaf,
+    XML,
+    CyExtern,
     Unknown = 0x62,
     Custom
   }
@@ -37,6 +40,7 @@ namespace Brivelin.PrilaZo.IO
   [Flags]
   public enum FileTypeCategoryFlags
   {
+    None = 0x0,
     AllowUseObjectSize = 0x1
   }
 

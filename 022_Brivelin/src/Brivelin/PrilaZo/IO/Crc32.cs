@@ -33,5 +33,22 @@ namespace Brivelin.PrilaZo.IO
 
 			return crc ^ 0xFFFFFFFF;
 		}
+
+		/// <summary>
+		/// The CRC of the next len bytes of the stream (read from its current position).
+		/// </summary>
+		public static uint
+		Encode (System.IO.Stream stream, uint len)
+		{
+			byte[] buf = new byte[len];
+			int read = 0;
+			while (read < len)
+			{
+				int n = stream.Read(buf, read, (int)len - read);
+				if (n <= 0) break;
+				read += n;
+			}
+			return Encode(buf, (uint)read);
+		}
 	}
 }

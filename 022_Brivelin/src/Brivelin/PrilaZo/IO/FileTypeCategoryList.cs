@@ -1,6 +1,5 @@
 using System;
 using System.Runtime.Serialization;
-using A = NineRays.Obfuscator.Evaluation.NRStrEvalAttribute;
 using Brivelin.PrilaZo.Collections;
 
 namespace Brivelin.PrilaZo.IO
@@ -93,7 +92,7 @@ namespace Brivelin.PrilaZo.IO
             // The category is added before its index is taken, so Count - 1 is the position it was
             // just given.
             base.Add(fileTypeCategory);
-            if (fileTypeCategory.CategoryID == FileTypeCategoryID.Custom)
+            if (Equals(fileTypeCategory.CategoryID, FileTypeCategoryType.Custom))
             {
                 // A Custom category's CustomCategoryID becomes its index in this list; for example
                 // the fourth category added gets 3. The ID is therefore only meaningful within the
@@ -110,7 +109,7 @@ namespace Brivelin.PrilaZo.IO
         /// This is category ID accessor, so that we can get categories based not only on their raw index.
         /// </summary>
         /// <param name="categoryID">The cstegory ID that we shoudl try to satisfy.</param>
-        public IFileTypeCategory this[FileTypeCategoryID categoryID]
+        public IFileTypeCategory this[FileTypeCategoryType categoryID]
         {
             get
             {
@@ -122,8 +121,8 @@ namespace Brivelin.PrilaZo.IO
                         // when its list index stored in CustomCategoryID equals the numeric value
                         // of the requested ID. The first match in list order wins; null entries
                         // are skipped.
-                        if((category.CategoryID == categoryID) || 
-                            ((category.CategoryID == FileTypeCategoryID.Custom) &&
+                        if((Equals(category.CategoryID, categoryID)) || 
+                            ((Equals(category.CategoryID, FileTypeCategoryType.Custom)) &&
                              (category.CustomCategoryID == (int)categoryID)))
                         {
                             return category;

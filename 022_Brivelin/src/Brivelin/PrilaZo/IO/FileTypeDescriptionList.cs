@@ -11,7 +11,7 @@ namespace Brivelin.PrilaZo.IO
 	/// from.
 	/// </summary>
 	[Serializable()]
-	public class FileTypeDescriptionList : IFileTypeDescriptionList, ICloneable
+	public class FileTypeDescriptionList : IFileTypeDescriptionList, IList, ICloneable
 	{
 		
 		/// <summary>

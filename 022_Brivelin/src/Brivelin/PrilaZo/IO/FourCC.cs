@@ -1,6 +1,5 @@
 using System;
 using System.IO;
-using Brivelin.PrilaZo.SimpleCrypto;
 
 namespace Brivelin.PrilaZo.IO
 {

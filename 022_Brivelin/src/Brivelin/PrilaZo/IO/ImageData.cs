@@ -2,7 +2,6 @@ using System;
 using System.IO;
 using System.Collections.Generic;
 using System.Runtime.Serialization;
-using A = NineRays.Obfuscator.Evaluation.NRStrEvalAttribute;
 using Brivelin.PrilaZo.Collections;
 using Brivelin.PrilaZo.Globalization;
 

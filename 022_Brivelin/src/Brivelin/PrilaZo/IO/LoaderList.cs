@@ -3,7 +3,6 @@ using System.Text;
 using System.Collections;
 using Brivelin.PrilaZo.Globalization;
 using Brivelin.PrilaZo.IO;
-using A = NineRays.Obfuscator.Evaluation.NRStrEvalAttribute;
 using NR = NineRays.Obfuscator.NotObfuscateAttribute;
 
 namespace Brivelin.PrilaZo.IO

@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using System.Drawing;
 using System.IO;
 using System.Collections.Generic;
-using Brivelin.PrilaZo.Persistence;
 
 namespace Brivelin.PrilaZo.IO
 {

@@ -11,7 +11,7 @@ namespace Brivelin.PrilaZo.IO
 	/// A list describing a collection of file system paths.
 	/// </summary>
 	[Serializable]
-	public class PathList : IPathList
+	public class PathList : IPathList, IList, ICloneable
 	{
 		/// <summary>
 		/// The internal shared data
@@ -385,7 +385,7 @@ namespace Brivelin.PrilaZo.IO
 		/// </summary>
 		IEnumerator IEnumerable.GetEnumerator()
 		{
-			return GetEnumerator();
+			return (IEnumerator)GetEnumerator();
 		}
 
 		/// <summary>
@@ -870,7 +870,7 @@ namespace Brivelin.PrilaZo.IO
 		/// iterate through a <see cref="PathList"/> collection.
 		/// </summary>
 		[Serializable]
-		private sealed class Enumerator : IPathEnumerator
+		private sealed class Enumerator : IPathEnumerator, IEnumerator
 		{
 			private readonly Data _data;
 			private int _count;

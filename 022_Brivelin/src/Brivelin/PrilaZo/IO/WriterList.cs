@@ -9,7 +9,7 @@ namespace Brivelin.PrilaZo.IO
     /// Represents a list of <see cref="IWriter"/> objects that can be accessed by index in an efficient manner.
     /// </summary>
     [Serializable]
-    public class WriterList : IWriterList
+    public class WriterList : IWriterList, IList, ICloneable
     {
         #region Private Data
 
@@ -1282,7 +1282,7 @@ namespace Brivelin.PrilaZo.IO
         }
 
         [ Serializable ]
-        private sealed class Enumerator : IWriterEnumerator
+        private sealed class Enumerator : IWriterEnumerator, IEnumerator
         {
             readonly Data _data;
             private int _count;

@@ -66,6 +66,11 @@ namespace Brivelin.PrilaZo.Threading
     Unknown
     , Running
     , Stopped
+    , Occupied
+    , Progress
+    , Stopping
+    , Working
+    , Finished
   }
 
   #endregion
