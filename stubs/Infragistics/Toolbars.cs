@@ -1,0 +1,380 @@
+// Stand-in for Infragistics.Win.UltraWinToolbars: tools, ribbon tabs and groups, and an application menu, shown with
+// Windows Forms controls (a tab control of button groups and a drop-down menu) in the top dock area.
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace Infragistics.Win.UltraWinToolbars
+{
+    public enum DockedPosition { Top, Bottom, Left, Right, Floating }
+    public enum MenuAnimationStyle { None, Random, Unfold, Slide, Fade, Default }
+    public enum RibbonDisplayMode { Default, ShowCaptionAndDescriptionOnToolsWhereAppropriate }
+    public enum RibbonToolSize { Default, ImageOnly, Normal, Large }
+    public enum ToolDisplayStyle { Default, ImageOnlyOnToolbars, TextOnlyAlways, TextOnlyInMenus, ImageAndText, ImageAndTextOnLeft }
+    public enum ToolbarStyle { Default, Office2000, OfficeXP, Office2003, VisualStudio2005, Office2007, Office2010, Office2013, WindowsVista }
+
+    public class AppearancesHolder
+    {
+        public Appearance Appearance { get; set; } = new Appearance();
+    }
+
+    /// <summary>What all instances of one tool (one key) share.</summary>
+    public class SharedProps
+    {
+        internal ToolBase Root;
+        private string caption = "";
+        private bool visible = true, enabled = true;
+        public string Caption { get { return caption; } set { caption = value ?? ""; Changed(); } }
+        public bool Visible { get { return visible; } set { visible = value; Changed(); } }
+        public bool Enabled { get { return enabled; } set { enabled = value; Changed(); } }
+        public string ToolTipText { get; set; }
+        public string StatusText { get; set; }
+        public string Category { get; set; }
+        public ToolDisplayStyle DisplayStyle { get; set; }
+        public AppearancesHolder AppearancesSmall { get; } = new AppearancesHolder();
+        public AppearancesHolder AppearancesLarge { get; } = new AppearancesHolder();
+        public Shortcut Shortcut { get; set; }
+        private void Changed() { Root?.Manager?.RequestRefresh(); }
+    }
+
+    /// <summary>What one placing of a tool has of its own.</summary>
+    public class InstanceProps
+    {
+        public bool IsFirstInGroup { get; set; }
+        public RibbonToolSize MinimumSizeOnRibbon { get; set; }
+        public RibbonToolSize PreferredSizeOnRibbon { get; set; }
+        public RibbonToolSize MaximumSizeOnRibbon { get; set; }
+        public string Caption { get; set; }
+        public bool Visible { get; set; } = true;
+    }
+
+    /// <summary>A tool. Placings of a tool carry its key; their shared properties are those of the tool of that key
+    /// in the manager's Tools.</summary>
+    public class ToolBase
+    {
+        private readonly SharedProps own = new SharedProps();
+        internal UltraToolbarsManager Manager;
+        public ToolBase() { own.Root = this; }
+        public ToolBase(string key) : this() { Key = key; }
+        public string Key { get; set; }
+        public object Tag { get; set; }
+        public string ForceApplyResources { get; set; }
+        public InstanceProps InstanceProps { get; } = new InstanceProps();
+        public SharedProps SharedPropsInternal { get { return own; } }
+        public SharedProps SharedProps
+        {
+            get
+            {
+                var root = Manager?.Tools[Key];
+                return root != null && root != this ? root.own : own;
+            }
+        }
+        public virtual bool Checked { get; set; }
+    }
+
+    public class ButtonTool : ToolBase
+    {
+        public ButtonTool(string key) : base(key) { }
+    }
+
+    public class StateButtonTool : ButtonTool
+    {
+        public StateButtonTool(string key) : base(key) { }
+    }
+
+    public class PopupMenuTool : ToolBase
+    {
+        public PopupMenuTool(string key) : base(key) { Tools = new ToolsCollection(() => Manager); }
+        public ToolsCollection Tools { get; }
+    }
+
+    /// <summary>Tools by index or key.</summary>
+    public class ToolsCollection : List<ToolBase>
+    {
+        private readonly Func<UltraToolbarsManager> manager;
+        public ToolsCollection(Func<UltraToolbarsManager> manager) { this.manager = manager; }
+        public ToolBase this[string key] { get { return Find(t => t.Key == key); } }
+        public new void Add(ToolBase tool) { tool.Manager = tool.Manager ?? manager(); base.Add(tool); manager()?.RequestRefresh(); }
+        public void AddTool(string key) { var m = manager(); var root = m?.Tools[key]; if (root != null) Add(root); }
+        public new void AddRange(IEnumerable<ToolBase> tools) { foreach (var t in tools) Add(t); }
+        public bool Exists(string key) { return this[key] != null; }
+    }
+
+    public class RibbonGroup
+    {
+        private string caption = "";
+        private bool visible = true;
+        internal UltraToolbarsManager Manager;
+        public RibbonGroup() { Tools = new ToolsCollection(() => Manager); }
+        public RibbonGroup(string key) : this() { Key = key; }
+        public RibbonGroup(string key, string caption) : this(key) { this.caption = caption ?? ""; }
+        public string Key { get; set; }
+        public string Caption { get { return caption; } set { caption = value ?? ""; Manager?.RequestRefresh(); } }
+        public bool Visible { get { return visible; } set { visible = value; Manager?.RequestRefresh(); } }
+        public ToolsCollection Tools { get; }
+    }
+
+    public class RibbonGroupCollection : List<RibbonGroup>
+    {
+        internal UltraToolbarsManager Manager;
+        public RibbonGroup this[string key] { get { return Find(g => g.Key == key); } }
+        public new void Add(RibbonGroup g) { g.Manager = Manager; base.Add(g); }
+        public new void AddRange(IEnumerable<RibbonGroup> groups) { foreach (var g in groups) Add(g); }
+    }
+
+    public class RibbonTab
+    {
+        private string caption = "";
+        private bool visible = true;
+        internal UltraToolbarsManager Manager;
+        public RibbonTab() { }
+        public RibbonTab(string key) { Key = key; }
+        public RibbonTab(string key, string caption) : this(key) { this.caption = caption ?? ""; }
+        public string Key { get; set; }
+        public string Caption { get { return caption; } set { caption = value ?? ""; Manager?.RequestRefresh(); } }
+        public bool Visible { get { return visible; } set { visible = value; Manager?.RequestRefresh(); } }
+        public RibbonGroupCollection Groups { get; } = new RibbonGroupCollection();
+    }
+
+    public class RibbonTabCollection : List<RibbonTab>
+    {
+        internal UltraToolbarsManager Manager;
+        public RibbonTab this[string key] { get { return Find(t => t.Key == key); } }
+        public new void Add(RibbonTab t) { t.Manager = Manager; t.Groups.Manager = Manager; foreach (var g in t.Groups) g.Manager = Manager; base.Add(t); Manager?.RequestRefresh(); }
+        public new void AddRange(IEnumerable<RibbonTab> tabs) { foreach (var t in tabs) Add(t); }
+    }
+
+    public class ToolArea
+    {
+        public ToolArea(Func<UltraToolbarsManager> manager) { NonInheritedTools = new ToolsCollection(manager); }
+        public ToolsCollection NonInheritedTools { get; }
+        public ToolsCollection Tools { get { return NonInheritedTools; } }
+        public int MinWidth { get; set; }
+    }
+
+    public class ApplicationMenu
+    {
+        public ApplicationMenu(Func<UltraToolbarsManager> manager)
+        {
+            ToolAreaLeft = new ToolArea(manager);
+            ToolAreaRight = new ToolArea(manager);
+            FooterToolbar = new ToolArea(manager);
+        }
+        public ToolArea ToolAreaLeft { get; }
+        public ToolArea ToolAreaRight { get; }
+        public ToolArea FooterToolbar { get; }
+    }
+
+    public class Ribbon
+    {
+        private bool visible;
+        private readonly UltraToolbarsManager manager;
+        internal Ribbon(UltraToolbarsManager manager)
+        {
+            this.manager = manager;
+            NonInheritedRibbonTabs = new RibbonTabCollection { Manager = manager };
+            ApplicationMenu = new ApplicationMenu(() => manager);
+        }
+        public bool Visible { get { return visible; } set { visible = value; manager.RequestRefresh(); } }
+        public RibbonTabCollection NonInheritedRibbonTabs { get; }
+        public RibbonTabCollection Tabs { get { return NonInheritedRibbonTabs; } }
+        public ApplicationMenu ApplicationMenu { get; }
+        public Image ApplicationMenuButtonImage { get; set; }
+        public RibbonDisplayMode DisplayMode { get; set; }
+        public string Caption { get; set; }
+        public RibbonTab SelectedTab { get; set; }
+    }
+
+    public class ToolClickEventArgs : EventArgs
+    {
+        public ToolClickEventArgs(ToolBase tool, object listToolItem) { Tool = tool; ListToolItem = listToolItem; }
+        public ToolBase Tool { get; }
+        public object ListToolItem { get; }
+    }
+    public delegate void ToolClickEventHandler(object sender, ToolClickEventArgs e);
+
+    /// <summary>Holds the tools and the ribbon; the dock area of the top edge shows them.</summary>
+    public class UltraToolbarsManager : Component, ISupportInitialize
+    {
+        private readonly List<UltraToolbarsDockArea> areas = new List<UltraToolbarsDockArea>();
+        public UltraToolbarsManager() { Tools = new ToolsCollection(() => this); Ribbon = new Ribbon(this); }
+        public UltraToolbarsManager(IContainer container) : this() { container?.Add(this); }
+        public ToolsCollection Tools { get; }
+        public Ribbon Ribbon { get; }
+        public ContainerControl DockWithinContainer { get; set; }
+        public Type DockWithinContainerBaseType { get; set; }
+        public ImageList ImageListSmall { get; set; }
+        public ImageList ImageListLarge { get; set; }
+        public ToolbarStyle Style { get; set; }
+        public MenuAnimationStyle MenuAnimationStyle { get; set; }
+        public int ShowFullMenusDelay { get; set; }
+        public int DesignerFlags { get; set; }
+        public bool IsGlassSupported { get { return false; } }
+        private bool visible = true;
+        public bool Visible { get { return visible; } set { visible = value; RequestRefresh(); } }
+        public event ToolClickEventHandler ToolClick;
+
+        public void BeginInit() { }
+        public void EndInit() { RequestRefresh(); }
+
+        internal void Attach(UltraToolbarsDockArea area) { if (!areas.Contains(area)) areas.Add(area); RequestRefresh(); }
+
+        internal void RequestRefresh() { foreach (var a in areas) a.RequestRefresh(); }
+
+        internal void OnToolClick(ToolBase tool)
+        {
+            ToolClick?.Invoke(this, new ToolClickEventArgs(Tools[tool.Key] ?? tool, null));
+        }
+    }
+
+    /// <summary>The strip along one edge of the form. The top one shows the ribbon: an application menu button,
+    /// one page per visible ribbon tab, and on it the visible groups with their tools.</summary>
+    public class UltraToolbarsDockArea : Control
+    {
+        private UltraToolbarsManager manager;
+        private DockedPosition position;
+        private bool refreshPending;
+        private TabControl tabs;
+        private ToolStrip menuStrip;
+
+        public UltraToolbarsDockArea() { Height = 0; }
+
+        public UltraToolbarsManager ToolbarsManager
+        {
+            get { return manager; }
+            set { manager = value; manager?.Attach(this); }
+        }
+        public DockedPosition DockedPosition
+        {
+            get { return position; }
+            set
+            {
+                position = value;
+                Dock = value == DockedPosition.Top ? DockStyle.Top : value == DockedPosition.Bottom ? DockStyle.Bottom
+                     : value == DockedPosition.Left ? DockStyle.Left : value == DockedPosition.Right ? DockStyle.Right : DockStyle.None;
+                RequestRefresh();
+            }
+        }
+        public int InitialResizeAreaExtent { get; set; }
+
+        private bool ShowsRibbon { get { return manager != null && position == DockedPosition.Top && manager.Visible && manager.Ribbon.Visible; } }
+
+        internal void RequestRefresh()
+        {
+            if (refreshPending) return;
+            if (!IsHandleCreated) { refreshPending = true; return; }
+            refreshPending = true;
+            BeginInvoke((MethodInvoker)Rebuild);
+        }
+
+        protected override void OnHandleCreated(EventArgs e)
+        {
+            base.OnHandleCreated(e);
+            Rebuild();
+        }
+
+        private void Rebuild()
+        {
+            refreshPending = false;
+            if (!ShowsRibbon)
+            {
+                Controls.Clear();
+                if (Dock == DockStyle.Left || Dock == DockStyle.Right) Width = 0; else Height = 0;
+                return;
+            }
+            int selected = tabs?.SelectedIndex ?? 0;
+            SuspendLayout();
+            Controls.Clear();
+            tabs = new TabControl { Dock = DockStyle.Fill };
+            foreach (var tab in manager.Ribbon.Tabs)
+            {
+                if (!tab.Visible) continue;
+                var page = new TabPage(tab.Caption) { BackColor = BackColor };
+                var flow = new FlowLayoutPanel { Dock = DockStyle.Fill, WrapContents = false, AutoScroll = true };
+                foreach (var group in tab.Groups)
+                {
+                    if (!group.Visible) continue;
+                    flow.Controls.Add(BuildGroup(group));
+                }
+                page.Controls.Add(flow);
+                tabs.TabPages.Add(page);
+            }
+            if (selected >= 0 && selected < tabs.TabPages.Count) tabs.SelectedIndex = selected;
+            menuStrip = new ToolStrip { Dock = DockStyle.Top, GripStyle = ToolStripGripStyle.Hidden };
+            var app = new ToolStripDropDownButton(manager.Ribbon.ApplicationMenuButtonImage == null ? "\u2630" : "")
+            {
+                Image = manager.Ribbon.ApplicationMenuButtonImage,
+                ShowDropDownArrow = false
+            };
+            var menu = manager.Ribbon.ApplicationMenu;
+            AddMenuItems(app.DropDownItems, menu.ToolAreaLeft.Tools);
+            if (HasVisible(menu.ToolAreaRight.Tools)) { app.DropDownItems.Add(new ToolStripSeparator()); AddMenuItems(app.DropDownItems, menu.ToolAreaRight.Tools); }
+            if (HasVisible(menu.FooterToolbar.Tools)) { app.DropDownItems.Add(new ToolStripSeparator()); AddMenuItems(app.DropDownItems, menu.FooterToolbar.Tools); }
+            menuStrip.Items.Add(app);
+            Controls.Add(tabs);
+            Controls.Add(menuStrip);
+            Height = 150;
+            ResumeLayout();
+        }
+
+        private bool HasVisible(ToolsCollection tools) { return tools.Exists(t => SharedOf(t).Visible); }
+
+        private SharedProps SharedOf(ToolBase t) { return (manager.Tools[t.Key] ?? t).SharedPropsInternal; }
+
+        private void AddMenuItems(ToolStripItemCollection items, ToolsCollection tools)
+        {
+            foreach (var t in tools)
+            {
+                var shared = SharedOf(t);
+                if (!shared.Visible) continue;
+                var item = new ToolStripMenuItem(shared.Caption, ImageOf(shared, false)) { Enabled = shared.Enabled };
+                if (t is PopupMenuTool popup) AddMenuItems(item.DropDownItems, popup.Tools);
+                else { var tool = t; item.Click += (s, e) => manager.OnToolClick(tool); }
+                items.Add(item);
+            }
+        }
+
+        private Image ImageOf(SharedProps shared, bool large)
+        {
+            var a = large ? shared.AppearancesLarge.Appearance : shared.AppearancesSmall.Appearance;
+            var img = a.GetImage(large ? manager.ImageListLarge ?? manager.ImageListSmall : manager.ImageListSmall);
+            if (img == null && large) img = shared.AppearancesSmall.Appearance.GetImage(manager.ImageListSmall);
+            return img;
+        }
+
+        private Control BuildGroup(RibbonGroup group)
+        {
+            var box = new GroupBox { Text = group.Caption, AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, Height = 100 };
+            var strip = new FlowLayoutPanel { Dock = DockStyle.Fill, AutoSize = true, WrapContents = false, FlowDirection = FlowDirection.LeftToRight };
+            foreach (var t in group.Tools)
+            {
+                var shared = SharedOf(t);
+                if (!shared.Visible) continue;
+                var b = new Button
+                {
+                    Text = shared.Caption,
+                    Image = ImageOf(shared, true),
+                    TextImageRelation = TextImageRelation.ImageAboveText,
+                    Enabled = shared.Enabled,
+                    AutoSize = true,
+                    MinimumSize = new Size(64, 64),
+                    FlatStyle = FlatStyle.Flat
+                };
+                b.FlatAppearance.BorderSize = 0;
+                var tool = t;
+                if (t is PopupMenuTool popup)
+                {
+                    var cm = new ContextMenuStrip();
+                    AddMenuItems(cm.Items, popup.Tools);
+                    b.Click += (s, e) => cm.Show(b, new Point(0, b.Height));
+                }
+                else b.Click += (s, e) => manager.OnToolClick(tool);
+                strip.Controls.Add(b);
+            }
+            box.Controls.Add(strip);
+            return box;
+        }
+    }
+}

@@ -1,0 +1,91 @@
+// Stand-in for Infragistics.Win (appearance, enums, shared helpers): only the members the callers use.
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace Infragistics.Win
+{
+    public enum DefaultableBoolean { Default, True, False }
+    public enum UIElementBorderStyle { Default, None, Solid, Inset, InsetSoft, Raised, RaisedSoft, Rounded1, Rounded4, RoundedSolid, Dotted, Dashed, TwoColor }
+    public enum ScaleImage { Never, OnlyWhenNeeded, Always }
+    public enum ToolTipDisplayStyle { Default, Standard, BalloonTip, Office2007 }
+    public enum ToolTipImage { Default, None, Info, Warning, Error }
+    public enum HAlign { Default, Left, Center, Right }
+    public enum VAlign { Default, Top, Middle, Bottom }
+
+    /// <summary>Look of an element: colours and image. The image may be an Image, or a key/index into an image list.</summary>
+    public class Appearance
+    {
+        public Appearance() { }
+        public Appearance(string key) { Key = key; }
+        public string Key { get; set; }
+        public Color BackColor { get; set; } = Color.Empty;
+        public Color BackColor2 { get; set; } = Color.Empty;
+        public Color ForeColor { get; set; } = Color.Empty;
+        public Color BorderColor { get; set; } = Color.Empty;
+        public object Image { get; set; }
+        public HAlign TextHAlign { get; set; }
+        public VAlign TextVAlign { get; set; }
+        public FontData FontData { get; } = new FontData();
+        public AppearanceOptions Options { get; } = new AppearanceOptions();
+
+        /// <summary>The image as a bitmap: an Image as is, a key or index looked up in the image list given.</summary>
+        public Image GetImage(ImageList list)
+        {
+            if (Image is Image img) return img;
+            if (list == null || Image == null) return null;
+            if (Image is string key) return list.Images.ContainsKey(key) ? list.Images[key] : null;
+            if (Image is int i) return i >= 0 && i < list.Images.Count ? list.Images[i] : null;
+            return null;
+        }
+    }
+
+    public class AppearanceOptions
+    {
+        public bool UseBackColor { get; set; }
+        public bool UseForeColor { get; set; }
+    }
+
+    public class FontData
+    {
+        public DefaultableBoolean Bold { get; set; }
+        public DefaultableBoolean Italic { get; set; }
+        public string Name { get; set; }
+        public float SizeInPoints { get; set; }
+    }
+
+    public class AppearancesCollection : List<Appearance> { }
+}
+
+namespace Infragistics.Win.AppStyling
+{
+    /// <summary>Application styling: the stand-in has no style libraries, so loading one keeps the plain look.</summary>
+    public static class StyleManager
+    {
+        public static bool Load(string fileName) { return false; }
+        public static bool Load(System.IO.Stream stream) { return false; }
+    }
+}
+
+namespace Infragistics.Win.AppStyling.Runtime
+{
+    public class InboxControlStyleSettings
+    {
+        public InboxControlStyleSettings(DefaultableBoolean enabled) { Enabled = enabled; }
+        public DefaultableBoolean Enabled { get; }
+    }
+
+    /// <summary>Keeps the style settings given per control; the plain Windows Forms look stays.</summary>
+    public class InboxControlStyler : Component, ISupportInitialize
+    {
+        private readonly Dictionary<Control, InboxControlStyleSettings> settings = new Dictionary<Control, InboxControlStyleSettings>();
+        public InboxControlStyler() { }
+        public InboxControlStyler(IContainer container) { container?.Add(this); }
+        public void SetStyleSettings(Control control, InboxControlStyleSettings value) { settings[control] = value; }
+        public InboxControlStyleSettings GetStyleSettings(Control control) { settings.TryGetValue(control, out var s); return s; }
+        public void BeginInit() { }
+        public void EndInit() { }
+    }
+}
