@@ -269,7 +269,7 @@ Partial Public Class Form_Katalog_Datensatztool
         Text_Lambda_V2_4.Text = ini.ReadSingle(Variable, "Lambda-Variable-4", 0) / 1000
         Text_Lambda_V2_5.Text = ini.ReadSingle(Variable, "Lambda-Variable-5", 0) / 1000
         Text_Lambda_V2_6.Text = ini.ReadSingle(Variable, "Lambda-Variable-6", 0) / 1000
-        DraraLio.Text = ini.ReadSingle(Variable, "Lambda-Variable-7", 0) / 1000
+        Text_Lambda_V2_7.Text = ini.ReadSingle(Variable, "Lambda-Variable-7", 0) / 1000
         Text_Lambda_V2_8.Text = ini.ReadSingle(Variable, "Lambda-Variable-8", 0) / 1000
         Text_Lambda_V2_9.Text = ini.ReadSingle(Variable, "Lambda-Variable-9", 0) / 1000
         Text_Lambda_V2_10.Text = ini.ReadSingle(Variable, "Lambda-Variable-10", 0) / 1000

@@ -293,7 +293,7 @@ Partial Public Class Form_Katalog_Datensatztool
         ProjektINI.Write(Variable, "Lambda-Variable-4", (CSng(Text_Lambda_V2_4.Text) * 1000).ToString)
         ProjektINI.Write(Variable, "Lambda-Variable-5", (CSng(Text_Lambda_V2_5.Text) * 1000).ToString)
         ProjektINI.Write(Variable, "Lambda-Variable-6", (CSng(Text_Lambda_V2_6.Text) * 1000).ToString)
-        ProjektINI.Write(Variable, "Lambda-Variable-7", (CSng(DraraLio.Text) * 1000).ToString)
+        ProjektINI.Write(Variable, "Lambda-Variable-7", (CSng(Text_Lambda_V2_7.Text) * 1000).ToString)
         ProjektINI.Write(Variable, "Lambda-Variable-8", (CSng(Text_Lambda_V2_8.Text) * 1000).ToString)
         ProjektINI.Write(Variable, "Lambda-Variable-9", (CSng(Text_Lambda_V2_9.Text) * 1000).ToString)
         ProjektINI.Write(Variable, "Lambda-Variable-10", (CSng(Text_Lambda_V2_10.Text) * 1000).ToString)

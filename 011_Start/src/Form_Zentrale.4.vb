@@ -84,7 +84,7 @@ Partial Public Class Form_Zentrale
                 Formular.Close()
             Next
         End If
-        form_clear()
+        Modul_Form_geoeffnet.form_clear()
     End Sub
 
     Private Sub Aktion_Menu_Handbuch()

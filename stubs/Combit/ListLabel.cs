@@ -46,6 +46,8 @@ namespace combit.Reporting
         IEnumerator IEnumerable.GetEnumerator() { return items.GetEnumerator(); }
     }
 
+    public class DesignerWorkspace { public List<string> ReadOnlyObjects { get; } = new List<string>(); }
+
     public class ProjectParameter
     {
         public ProjectParameter(string name, string value) { Name = name; Value = value; }
@@ -112,6 +114,8 @@ namespace combit.Reporting
         public LlUnits Unit { get; set; }
         public bool UseHardwareCopiesForLabels { get; set; }
         public bool UseTableSchemaForDesignMode { get; set; }
+        public DesignerWorkspace DesignerWorkspace { get; } = new DesignerWorkspace();
+        public DataBindingMode NewDataBindingMode { get; set; }
         public event AutoDefineNewPageHandler AutoDefineNewPage;
 
         public void SetDataBinding(object source, string dataMember) { dataSource = source; }
@@ -215,6 +219,8 @@ namespace combit.Reporting
         public int CurrentPage { get; set; }
         public bool ForceReadOnly { get; set; }
         public bool ShowThumbnails { get; set; }
+        public string FileName { get; set; }
+        public int PageCount { get { return 0; } }
         public bool ShowToolbar { get; set; }
         public bool SlideshowMode { get; set; }
         public ToolbarButtons ToolbarButtons { get; } = new ToolbarButtons();
@@ -226,6 +232,7 @@ namespace combit.Reporting
         public ListLabelRTFControl() { }
         public ListLabelRTFControl(IContainer container) { container?.Add(this); }
         public ListLabel ParentComponent { get; set; }
+        public string Content { get { return Rtf; } set { if (value != null && value.StartsWith("{\\rtf")) Rtf = value; else Text = value ?? ""; } }
     }
 }
 

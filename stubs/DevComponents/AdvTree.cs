@@ -23,6 +23,8 @@ namespace DevComponents.AdvTree
 
     public class CellLayout { }
 
+    public class ColumnHeader { public string Text { get; set; } public string Name { get; set; } }
+
     public class NodeConnector
     {
         public Color LineColor { get; set; }
@@ -61,6 +63,19 @@ namespace DevComponents.AdvTree
         public eExpandButtonType ExpandButtonType { get; set; }
         public eView View { get; set; }
         public DevComponents.DotNetBar.ElementStyle NodeStyle { get; set; }
+        public DevComponents.DotNetBar.ElementStyle NodeStyleMouseOver { get; set; }
+        public DevComponents.DotNetBar.ElementStyle BackgroundStyle { get; } = new DevComponents.DotNetBar.ElementStyle();
+        public string LicenseKey { get; set; }
+        public bool DragDropEnabled { get; set; }
+        public Size TileSize { get; set; }
+        public List<ColumnHeader> Columns { get; } = new List<ColumnHeader>();
+        /// <summary>Index of the selected node among the top-level nodes; -1 when none.</summary>
+        public int SelectedIndex
+        {
+            get { return base.SelectedNode == null ? -1 : Nodes.IndexOf(base.SelectedNode); }
+            set { base.SelectedNode = value >= 0 && value < Nodes.Count ? Nodes[value] : null; }
+        }
+        public void ClearAndDisposeAllNodes() { Nodes.Clear(); }
         public List<DevComponents.DotNetBar.ElementStyle> Styles { get; } = new List<DevComponents.DotNetBar.ElementStyle>();
         public new Node SelectedNode { get { return base.SelectedNode as Node; } set { base.SelectedNode = value; } }
         public event TreeNodeMouseEventHandler NodeClick;

@@ -21,6 +21,8 @@ namespace DevComponents.DotNetBar.Controls
         public Color BorderColor { get; set; }
         public bool IsReadOnly { get { return AutoCheck == false; } set { AutoCheck = !value; } }
         public eDotNetBarStyle Style { get; set; }
+        public ElementStyle BackgroundStyle { get; } = new ElementStyle();
+        public object ValueObject { get { return Value ? "Y" : "N"; } set { Value = value is bool b ? b : string.Equals(System.Convert.ToString(value), "Y", StringComparison.OrdinalIgnoreCase); } }
         public event EventHandler ValueChanged;
         protected override void OnCheckedChanged(EventArgs e) { base.OnCheckedChanged(e); UpdateText(); ValueChanged?.Invoke(this, e); }
         private void UpdateText() { Text = Checked ? onText : offText; }
@@ -34,6 +36,7 @@ namespace DevComponents.DotNetBar.Controls
         public string Symbol { get { return symbol; } set { symbol = value ?? ""; Text = symbol; } }
         public eSymbolSet SymbolSet { get; set; }
         public Color SymbolColor { get { return ForeColor; } set { ForeColor = value; } }
+        public ElementStyle BackgroundStyle { get; } = new ElementStyle();
     }
 
     /// <summary>Busy indicator: a marquee progress bar shown while running.</summary>

@@ -46,6 +46,11 @@ namespace DevComponents.DotNetBar
         public int PaddingTop { get; set; }
         public Color TextColor { get; set; }
         public Font Font { get; set; }
+        public Color BorderBottomColor { get; set; }
+        public Color BorderLeftColor { get; set; }
+        public Color BorderRightColor { get; set; }
+        public Color BorderTopColor { get; set; }
+        public Color BackColor2SchemePart { get; set; }
     }
 
     /// <summary>An item of a bar; it has sub items and raises Click.</summary>
@@ -166,6 +171,16 @@ namespace DevComponents.DotNetBar
     public class SuperTabItem : BaseItem
     {
         public Control AttachedControl { get; set; }
+        public eItemAlignment TextAlignment { get; set; }
+        public Font TabFont { get; set; }
+        public Font SelectedTabFont { get; set; }
+        public bool GlobalItem { get; set; }
+    }
+
+    public class SuperTabControlBox : BaseItem
+    {
+        public BaseItem CloseBox { get; } = new BaseItem();
+        public BaseItem MenuBox { get; } = new BaseItem();
     }
 
     public class SuperTabControlPanel : Panel
@@ -178,6 +193,11 @@ namespace DevComponents.DotNetBar
     {
         public SuperTabControl() { Tabs = new SubItemsCollection(new BaseItem()); }
         public SubItemsCollection Tabs { get; }
+        public SuperTabControlBox ControlBox { get; } = new SuperTabControlBox();
+        public Font TabFont { get; set; }
+        public Font SelectedTabFont { get; set; }
+        public bool ReorderTabsEnabled { get; set; }
+        public int SelectedTabIndex { get { return SelectedIndex; } set { if (value < TabCount) SelectedIndex = value; } }
     }
 }
 

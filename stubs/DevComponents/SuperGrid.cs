@@ -33,10 +33,21 @@ namespace DevComponents.DotNetBar.SuperGrid
         public string HeaderText { get; set; }
         public int Width { get; set; } = 100;
         public Type EditorType { get; set; }
+        public CellVisualStyles CellStyles { get; } = new CellVisualStyles();
     }
+
+    public class CellVisualStyle { public Style.Alignment ImageAlignment { get; set; } }
+    public class CellVisualStyles { public CellVisualStyle Default { get; } = new CellVisualStyle(); }
+    public class GridColumnHeader { public int RowHeight { get; set; } }
+    public class FilterColors { public System.Drawing.Color SysFunction { get; set; } }
 
     public class GridPanel
     {
+        public bool UseAlternateRowStyle { get; set; }
+        public SortLevel SortLevel { get; set; }
+        public int RowHeaderWidth { get; set; }
+        public bool MultiSelect { get; set; }
+        public GridColumnHeader ColumnHeader { get; } = new GridColumnHeader();
         public List<GridColumn> Columns { get; } = new List<GridColumn>();
         public List<GridRow> Rows { get; } = new List<GridRow>();
     }
@@ -44,5 +55,7 @@ namespace DevComponents.DotNetBar.SuperGrid
     public class SuperGridControl : DataGridView
     {
         public GridPanel PrimaryGrid { get; } = new GridPanel();
+        public string LicenseKey { get; set; }
+        public FilterColors FilterExprColors { get; } = new FilterColors();
     }
 }

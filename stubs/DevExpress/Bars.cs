@@ -26,7 +26,7 @@ namespace DevExpress.LookAndFeel
     {
         public static UserLookAndFeel Default { get; } = new UserLookAndFeel();
         public LookAndFeelStyle Style { get; set; }
-        public string SkinName { get; private set; } = "";
+        public string SkinName { get; set; } = "";
         public bool UseDefaultLookAndFeel { get; set; } = true;
         public void SetSkinStyle(SkinStyle skin) { SkinName = skin.ToString(); }
         public void SetSkinStyle(string skin) { SkinName = skin; }
@@ -80,6 +80,7 @@ namespace DevExpress.XtraBars
 
     public class BarButtonItem : BarItem
     {
+        public int OutlineLevel { get; set; }
         public bool Down { get; set; }
         public BarButtonStyle ButtonStyle { get; set; }
     }
@@ -143,4 +144,8 @@ namespace DevExpress.XtraBars
 namespace DevExpress.XtraBars.Commands.Ribbon
 {
     public class ControlCommandBasedRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { }
+    public class ControlCommandBasedRibbonPageCategory<TControl, TCommandId> : ControlCommandBasedRibbonPageCategory
+    {
+        public new TControl Control { get; set; }
+    }
 }

@@ -13,6 +13,19 @@ namespace DevExpress.XtraBars.Ribbon
     public enum RibbonControlStyle { Default, Office2007, Office2010, Office2013, Office2019 }
 
     public class RibbonItemStylesHolder { }
+    public class AppearanceOptions { public bool UseBackColor { get; set; } }
+    public class CategoryAppearance { public Color BackColor { get; set; } public AppearanceOptions Options { get; } = new AppearanceOptions(); }
+    public class GalleryItemGroupCollection : List<GalleryItemGroup> { public new void AddRange(IEnumerable<GalleryItemGroup> g) { base.AddRange(g); } }
+    public class RibbonGallery
+    {
+        public GalleryItemGroupCollection Groups { get; } = new GalleryItemGroupCollection();
+        public int ColumnCount { get; set; }
+        public int RowCount { get; set; }
+        public bool ShowItemText { get; set; }
+        public Size ImageSize { get; set; }
+        public bool AllowHoverImages { get; set; }
+        public Utils.DefaultBoolean ShowGroupCaption { get; set; }
+    }
 
     public class ReduceOperation
     {
@@ -28,7 +41,15 @@ namespace DevExpress.XtraBars.Ribbon
         public string Name { get; set; }
     }
 
-    public class RibbonGalleryBarItem : BarItem { }
+    public class RibbonGalleryBarItem : BarItem
+    {
+        public RibbonGallery Gallery { get; } = new RibbonGallery();
+        public RibbonGallery PopupGallery { get; } = new RibbonGallery();
+        public BarButtonItem NewItemLink { get; set; }
+        public BarButtonItem ModifyItemLink { get; set; }
+        public BarButtonItem DeleteItemLink { get; set; }
+        public object CurrentItem { get; set; }
+    }
 
     public class RibbonPageGroup : Component
     {
@@ -67,12 +88,19 @@ namespace DevExpress.XtraBars.Ribbon
         public Color Color { get; set; }
         public bool Visible { get; set; }
         public object Control { get; set; }
+        public DevExpress.XtraBars.Ribbon.CategoryAppearance Appearance { get; } = new CategoryAppearance();
         public RibbonPageCollection Pages { get; } = new RibbonPageCollection();
     }
 
     public class RibbonPageCategoryCollection : List<RibbonPageCategory>
     {
         public new void AddRange(IEnumerable<RibbonPageCategory> c) { base.AddRange(c); }
+    }
+
+    public enum RibbonShowApplicationButton { Default, True, False }
+    public class RibbonRepositoryItems : List<DevExpress.XtraEditors.Repository.RepositoryItem>
+    {
+        public new void AddRange(IEnumerable<DevExpress.XtraEditors.Repository.RepositoryItem> items) { base.AddRange(items); }
     }
 
     public class RibbonBarItems : List<BarItem>
@@ -99,6 +127,11 @@ namespace DevExpress.XtraBars.Ribbon
         public bool ToolbarLocation { get; set; }
         public object Images { get; set; }
         public object LargeImages { get; set; }
+        public BarButtonItem ExpandCollapseItem { get; } = new BarButtonItem();
+        public BarItem SearchEditItem { get; } = new BarItem();
+        public RibbonRepositoryItems RepositoryItems { get; } = new RibbonRepositoryItems();
+        public BarItemLinkCollection PageHeaderItemLinks { get; } = new BarItemLinkCollection();
+        public RibbonShowApplicationButton ShowApplicationButton { get; set; }
         public void BeginInit() { }
         public void EndInit() { if (IsHandleCreated) Rebuild(); }
 

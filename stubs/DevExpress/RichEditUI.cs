@@ -63,18 +63,18 @@ namespace DevExpress.XtraRichEdit.UI
     public class FileSaveAsItem : BarButtonItem { }
     public class FileSaveItem : BarButtonItem { }
     public class FindItem : BarButtonItem { }
-    public class FloatingObjectBringForwardItem : BarSubItem { }
-    public class FloatingObjectBringForwardSubItem : BarButtonItem { }
+    public class FloatingObjectBringForwardItem : BarButtonItem { }
+    public class FloatingObjectBringForwardSubItem : BarSubItem { }
     public class FloatingObjectBringInFrontOfTextItem : BarButtonItem { }
     public class FloatingObjectBringToFrontItem : BarButtonItem { }
-    public class FloatingObjectSendBackwardItem : BarSubItem { }
-    public class FloatingObjectSendBackwardSubItem : BarButtonItem { }
+    public class FloatingObjectSendBackwardItem : BarButtonItem { }
+    public class FloatingObjectSendBackwardSubItem : BarSubItem { }
     public class FloatingObjectSendBehindTextItem : BarButtonItem { }
     public class FloatingObjectSendToBackItem : BarButtonItem { }
-    public class FloatingPictureToolsArrangePageGroup : BarButtonItem { }
-    public class FloatingPictureToolsFormatPage : BarButtonItem { }
-    public class FloatingPictureToolsRibbonPageCategory : DevExpress.XtraBars.Commands.Ribbon.ControlCommandBasedRibbonPageCategory { }
-    public class FloatingPictureToolsShapeStylesPageGroup : BarButtonItem { }
+    public class FloatingPictureToolsArrangePageGroup : RibbonPageGroup { }
+    public class FloatingPictureToolsFormatPage : RibbonPage { }
+    public class FloatingPictureToolsRibbonPageCategory : DevExpress.XtraBars.Commands.Ribbon.ControlCommandBasedRibbonPageCategory<DevExpress.XtraRichEdit.RichEditControl, DevExpress.XtraRichEdit.Commands.RichEditCommandId> { }
+    public class FloatingPictureToolsShapeStylesPageGroup : RibbonPageGroup { }
     public class FontRibbonPageGroup : RibbonPageGroup { }
     public class FontSizeDecreaseItem : BarButtonItem { }
     public class FontSizeIncreaseItem : BarButtonItem { }
@@ -89,7 +89,7 @@ namespace DevExpress.XtraRichEdit.UI
     public class HeaderFooterToolsDesignNavigationRibbonPageGroup : RibbonPageGroup { }
     public class HeaderFooterToolsDesignOptionsRibbonPageGroup : RibbonPageGroup { }
     public class HeaderFooterToolsDesignRibbonPage : RibbonPage { }
-    public class HeaderFooterToolsRibbonPageCategory : DevExpress.XtraBars.Commands.Ribbon.ControlCommandBasedRibbonPageCategory { }
+    public class HeaderFooterToolsRibbonPageCategory : DevExpress.XtraBars.Commands.Ribbon.ControlCommandBasedRibbonPageCategory<DevExpress.XtraRichEdit.RichEditControl, DevExpress.XtraRichEdit.Commands.RichEditCommandId> { }
     public class HomeRibbonPage : RibbonPage { }
     public class IllustrationsRibbonPageGroup : RibbonPageGroup { }
     public class IncreaseIndentItem : BarButtonItem { }
@@ -216,7 +216,7 @@ namespace DevExpress.XtraRichEdit.UI
     public class TableStyleOptionsRibbonPageGroup : RibbonPageGroup { }
     public class TableStylesRibbonPageGroup : RibbonPageGroup { }
     public class TableTableRibbonPageGroup : RibbonPageGroup { }
-    public class TableToolsRibbonPageCategory : DevExpress.XtraBars.Commands.Ribbon.ControlCommandBasedRibbonPageCategory { }
+    public class TableToolsRibbonPageCategory : DevExpress.XtraBars.Commands.Ribbon.ControlCommandBasedRibbonPageCategory<DevExpress.XtraRichEdit.RichEditControl, DevExpress.XtraRichEdit.Commands.RichEditCommandId> { }
     public class TablesRibbonPageGroup : RibbonPageGroup { }
     public class TextRibbonPageGroup : RibbonPageGroup { }
     public class ToggleBandedColumnsItem : BarCheckItem { }

@@ -16,6 +16,14 @@ namespace Infragistics.Win.UltraWinTabControl
     public enum ViewStyle { Default, Standard, Office2003, Office2007, VisualStudio2005, VisualStudio2008, VisualStudio2012 }
     public enum UltraTabControlStyle { Default, Flat, PropertyPage, VisualStudio2005, Wizard }
 
+    public class Margins
+    {
+        public int Left { get; set; }
+        public int Right { get; set; }
+        public int Top { get; set; }
+        public int Bottom { get; set; }
+    }
+
     /// <summary>The page of one tab.</summary>
     public class UltraTabPageControl : TabPage
     {
@@ -81,6 +89,8 @@ namespace Infragistics.Win.UltraWinTabControl
         public Appearance Appearance { get; set; } = new Appearance();
         public Appearance ClientAreaAppearance { get; set; } = new Appearance();
         public bool UseAppStyling { get; set; }
+        public Margins TabPageMargins { get; } = new Margins();
+        public DefaultableBoolean ShowButtonSeparators { get; set; }
         public event SelectedTabChangedEventHandler SelectedTabChanged;
 
         public new UltraTab SelectedTab

@@ -211,7 +211,7 @@ namespace Infragistics.Win.UltraWinToolbars
         public MenuAnimationStyle MenuAnimationStyle { get; set; }
         public int ShowFullMenusDelay { get; set; }
         public int DesignerFlags { get; set; }
-        public bool IsGlassSupported { get { return false; } }
+        public bool IsGlassSupported { get; set; }
         private bool visible = true;
         public bool Visible { get { return visible; } set { visible = value; RequestRefresh(); } }
         public event ToolClickEventHandler ToolClick;

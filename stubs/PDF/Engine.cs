@@ -149,13 +149,8 @@ namespace PdfEngine
             finally { i.Doc.Dispose(); i.Doc = null; }
         }
 
-        public static int pdfCloseFileEx(IntPtr inst, object fileName)
-        {
-            var i = Get(inst);
-            if (i == null) return 0;
-            if (fileName is string f && f.Length > 0) i.OutputFile = f;
-            return pdfCloseFile(inst);
-        }
+        /// <summary>Writing an encrypted file is not part of the stand-in.</summary>
+        public static int pdfCloseFileEx(IntPtr inst, object openPwd, object ownerPwd, object keyLen, object restrict) { return 0; }
 
         private static void Error(Instance i, string message)
         {

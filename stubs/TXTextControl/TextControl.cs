@@ -35,6 +35,8 @@ namespace TXTextControl
 
     public class TableRowCollection
     {
+        public bool CanAdd { get { return false; } }
+        public bool CanRemove { get { return false; } }
         public bool Add(TableAddPosition position, int count) { return false; }
         public bool Remove() { return false; }
         public TableRow GetItem() { return null; }
@@ -42,6 +44,8 @@ namespace TXTextControl
 
     public class TableColumnCollection
     {
+        public bool CanAdd { get { return false; } }
+        public bool CanRemove { get { return false; } }
         public bool Add(TableAddPosition position) { return false; }
         public bool Remove() { return false; }
     }
