@@ -36,6 +36,7 @@ namespace DevComponents.AdvTree
     {
         public Node() { }
         public Node(string text) : base(text) { }
+        public Node(string text, DevComponents.DotNetBar.ElementStyle style) : base(text) { Style = style; }
         public List<Cell> Cells { get; } = new List<Cell>();
         public new Node Parent { get { return base.Parent as Node; } }
         public Image Image { get; set; }

@@ -46,6 +46,7 @@ namespace DevComponents.DotNetBar.Controls
         public eCircularProgressType ProgressBarType { get; set; }
         public Color ProgressColor { get { return ForeColor; } set { ForeColor = value; } }
         public bool IsRunning { get; set; }
+        public ElementStyle BackgroundStyle { get; } = new ElementStyle();
         public new eDotNetBarStyle Style2 { get; set; }
         public void Start() { IsRunning = true; MarqueeAnimationSpeed = 30; }
         public void Stop() { IsRunning = false; MarqueeAnimationSpeed = 0; }

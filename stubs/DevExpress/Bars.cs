@@ -81,6 +81,7 @@ namespace DevExpress.XtraBars
     public class BarButtonItem : BarItem
     {
         public int OutlineLevel { get; set; }
+        public string SearchTags { get; set; }
         public bool Down { get; set; }
         public BarButtonStyle ButtonStyle { get; set; }
     }

@@ -32,6 +32,9 @@ namespace DevExpress.XtraBars.Ribbon
         public ReduceOperationBehavior Behavior { get; set; }
         public RibbonPageGroup Group { get; set; }
         public ReduceOperationType Operation { get; set; }
+        public string GroupName { get; set; }
+        public int ItemLinkIndex { get; set; }
+        public int ItemLinksCount { get; set; }
         public RibbonPage Page { get; set; }
     }
 
@@ -44,7 +47,7 @@ namespace DevExpress.XtraBars.Ribbon
     public class RibbonGalleryBarItem : BarItem
     {
         public RibbonGallery Gallery { get; } = new RibbonGallery();
-        public RibbonGallery PopupGallery { get; } = new RibbonGallery();
+        public RibbonGallery PopupGallery { get; set; } = new RibbonGallery();
         public BarButtonItem NewItemLink { get; set; }
         public BarButtonItem ModifyItemLink { get; set; }
         public BarButtonItem DeleteItemLink { get; set; }
