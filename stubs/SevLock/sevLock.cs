@@ -1,5 +1,6 @@
-// Stand-in for the licence library: it reads no key file and registers nothing, so every check of a key file
-// fails; its trial counter reports the first day of use. It makes and accepts no key.
+// Stand-in for the licence library (a licence server): it always refuses. It reads no key file and registers
+// nothing, and it has no trial to give: asking for the days used fails as with no licence server, which the
+// program's check treats as "no licence" (demo mode). It makes and accepts no key.
 using System;
 
 namespace sevSoft
@@ -16,7 +17,8 @@ namespace sevSoft
         public bool Expired { get; set; }
         public sevLockError ErrCode { get; private set; } = sevLockError.sevErrNone;
         public bool IsRegistered { get { return false; } }
-        public string DaysUsed { get { return "1"; } }
+        /// <summary>No trial is available: the count cannot be had.</summary>
+        public string DaysUsed { get { throw new InvalidOperationException("No licence server: no trial available."); } }
 
         /// <summary>No key file is accepted.</summary>
         public bool ReadKeyFile(string fileName, bool silent) { ErrCode = sevLockError.sevErrKeyFile; return false; }
