@@ -592,6 +592,7 @@ Partial Class Form_Katalog_GWN_Suche
         'ImageListExplorer
         '
         Me.ImageListExplorer.ImageStream = CType(resources.GetObject("ImageListExplorer.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        If Me.ImageListExplorer.Images.Count = 0 Then Me.ImageListExplorer.Images.AddRange(Enumerable.Range(0, 32).Select(Function(i) CType(New System.Drawing.Bitmap(16, 16), System.Drawing.Image)).ToArray())
         Me.ImageListExplorer.TransparentColor = System.Drawing.Color.Transparent
         Me.ImageListExplorer.Images.SetKeyName(0, "7_2 Kellerboden.png")
         Me.ImageListExplorer.Images.SetKeyName(1, "7_3 Bodenplatte auf Erdreich.png")
@@ -629,6 +630,7 @@ Partial Class Form_Katalog_GWN_Suche
         'ImageList1
         '
         Me.ImageList1.ImageStream = CType(resources.GetObject("ImageList1.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        If Me.ImageList1.Images.Count = 0 Then Me.ImageList1.Images.AddRange(Enumerable.Range(0, 2).Select(Function(i) CType(New System.Drawing.Bitmap(16, 16), System.Drawing.Image)).ToArray())
         Me.ImageList1.TransparentColor = System.Drawing.Color.Transparent
         Me.ImageList1.Images.SetKeyName(0, "Layerbild-003.png")
         Me.ImageList1.Images.SetKeyName(1, "Layerbild-001.png")

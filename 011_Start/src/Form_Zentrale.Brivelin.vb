@@ -319,13 +319,14 @@ Partial Class Form_Zentrale
         Me.TreeView_Plausibilitaetspruefung.ForeColor = System.Drawing.Color.DarkRed
         Me.TreeView_Plausibilitaetspruefung.FullRowSelect = True
         Me.TreeView_Plausibilitaetspruefung.Name = "TreeView_Plausibilitaetspruefung"
-        Me.TreeView_Plausibilitaetspruefung.Nodes.AddRange(New System.Windows.Forms.TreeNode() {CType(resources.GetObject("TreeView_Plausibilitaetspruefung.Nodes"), System.Windows.Forms.TreeNode)})
+        Me.TreeView_Plausibilitaetspruefung.Nodes.AddRange(New System.Windows.Forms.TreeNode() {If(CType(resources.GetObject("TreeView_Plausibilitaetspruefung.Nodes"), System.Windows.Forms.TreeNode), New System.Windows.Forms.TreeNode())})
         Me.TreeView_Plausibilitaetspruefung.ShowLines = False
         Me.InboxControlStyler1.SetStyleSettings(Me.TreeView_Plausibilitaetspruefung, New Infragistics.Win.AppStyling.Runtime.InboxControlStyleSettings(Infragistics.Win.DefaultableBoolean.[Default]))
         '
         'ImageList
         '
         Me.ImageList.ImageStream = CType(resources.GetObject("ImageList.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        If Me.ImageList.Images.Count = 0 Then Me.ImageList.Images.AddRange(Enumerable.Range(0, 30).Select(Function(i) CType(New System.Drawing.Bitmap(16, 16), System.Drawing.Image)).ToArray())
         Me.ImageList.TransparentColor = System.Drawing.Color.Fuchsia
         Me.ImageList.Images.SetKeyName(0, "New.ico")
         Me.ImageList.Images.SetKeyName(1, "Open.ico")

@@ -43,8 +43,6 @@ Module Modul_Start
             .Demo = True
             .Druckstyle = 0
             .Bildnummer = 0
-            .Scale_Import = 1
-            .Scale_Print = 1
             .Calculation = 0
             .Calculation_Decimaltrennzeichen = 0
         End With
@@ -54,6 +52,9 @@ Module Modul_Start
 
         Dim Datei_INI As Modul_INI = New Modul_INI(VB_Version.Datendatei)
         VB_Version.Decimaltrennzeichen = Datei_INI.ReadInteger("Daten", "Decimaltrennzeichen", 0)
+        ' Picture scales in tenths (the company-data form offers 4 to 10); 10 keeps pictures at their size.
+        VB_Version.Scale_Import = Datei_INI.ReadInteger("Daten", "Scale-Import", 10)
+        VB_Version.Scale_Print = Datei_INI.ReadInteger("Daten", "Scale-Print", 10)
         VB_Version.Lizenzname = Datei_INI.ReadString("Daten", "Lizenzname", "")
         VB_Version.Lizenznummer = Datei_INI.ReadString("Daten", "Lizenznummer", "")
     End Sub

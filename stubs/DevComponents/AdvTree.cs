@@ -58,8 +58,10 @@ namespace DevComponents.AdvTree
     public delegate void TreeNodeMouseEventHandler(object sender, TreeNodeMouseEventArgs e);
 
     /// <summary>A tree: node clicks and double clicks are raised with the node.</summary>
-    public class AdvTree : TreeView
+    public class AdvTree : TreeView, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         public NodeConnector NodesConnector { get; set; }
         public eExpandButtonType ExpandButtonType { get; set; }
         public eView View { get; set; }

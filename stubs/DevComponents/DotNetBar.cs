@@ -183,14 +183,18 @@ namespace DevComponents.DotNetBar
         public BaseItem MenuBox { get; } = new BaseItem();
     }
 
-    public class SuperTabControlPanel : Panel
+    /// <summary>The page of a SuperTabControl; its tab shows the text of its SuperTabItem.</summary>
+    public class SuperTabControlPanel : TabPage
     {
         public SuperTabItem TabItem { get; set; }
+        public override string Text { get { return TabItem != null ? TabItem.Text : base.Text; } set { base.Text = value; } }
     }
 
     /// <summary>A tab control whose tabs are SuperTabItems showing their attached panels.</summary>
-    public class SuperTabControl : TabControl
+    public class SuperTabControl : TabControl, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         public SuperTabControl() { Tabs = new SubItemsCollection(new BaseItem()); }
         public SubItemsCollection Tabs { get; }
         public SuperTabControlBox ControlBox { get; } = new SuperTabControlBox();

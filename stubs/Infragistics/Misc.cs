@@ -8,8 +8,10 @@ namespace Infragistics.Win.Misc
     public enum GroupBoxViewStyle { Default, Office2003, Office2007, Office2010, XP, VisualStudio2005 }
 
     /// <summary>A group box with a header text; header position and view style are kept, the plain frame is drawn.</summary>
-    public class UltraGroupBox : GroupBox
+    public class UltraGroupBox : GroupBox, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         public GroupBoxHeaderPosition HeaderPosition { get; set; }
         public GroupBoxViewStyle ViewStyle { get; set; }
         public UIElementBorderStyle BorderStyle { get; set; }

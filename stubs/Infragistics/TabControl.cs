@@ -75,8 +75,10 @@ namespace Infragistics.Win.UltraWinTabControl
     public delegate void SelectedTabChangedEventHandler(object sender, SelectedTabChangedEventArgs e);
 
     /// <summary>A tab control: the shown pages are those of the visible tabs, in the order of Tabs.</summary>
-    public class UltraTabControl : TabControl
+    public class UltraTabControl : TabControl, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         private readonly UltraTabsCollection tabs;
         private bool syncing;
         public UltraTabControl() { tabs = new UltraTabsCollection(this); }
