@@ -806,6 +806,8 @@ namespace Brivelin.CyMath.Collections
             _count = _data.Count;
             _index = -1;
          }
+
+         public void Dispose() { }
       }
 
       /// <summary>

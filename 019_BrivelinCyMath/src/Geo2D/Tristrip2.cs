@@ -4,7 +4,7 @@ using System.Runtime.Serialization;
 
 namespace Brivelin.CyMath.Geo2D {
 
-	using CyUtil;
+	using Brivelin.PrilaZo;
 	using Collections;
 
 	/// <summary>

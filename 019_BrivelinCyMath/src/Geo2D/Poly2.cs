@@ -6,10 +6,10 @@ using System.Windows.Forms;
 
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Collections;
-using Brivelin.JalneRel.Collections;
-using Brivelin.JalneRel.Geo3D;
+using Brivelin.CyMath.Collections;
+using Brivelin.CyMath.Geo3D;
 
-namespace Brivelin.JalneRel.Geo2D
+namespace Brivelin.CyMath.Geo2D
 {
     /// <summary>
     /// Poly2 describes a closed or open polygon with 2D vectors.

@@ -1,0 +1,42 @@
+using System;
+using System.Collections.Generic;
+using Brivelin.CyMath.Geo2D;
+
+namespace Brivelin.CyMath.Collections
+{
+    /// <summary>
+    /// A list of Poly2Exs.
+    /// </summary>
+    [Serializable]
+    public class Poly2ExList : List<Poly2Ex>
+    {
+        public Poly2ExList()
+        {
+        }
+
+        public Poly2ExList(int capacity)
+            : base(capacity)
+        {
+        }
+
+        /// <summary>
+        /// Adds the item at the end and returns its index.
+        /// </summary>
+        public new int Add(Poly2Ex item)
+        {
+            base.Add(item);
+            return Count - 1;
+        }
+
+        /// <summary>
+        /// A new list of copies of the items.
+        /// </summary>
+        public Poly2ExList Copy()
+        {
+            Poly2ExList result = new Poly2ExList(Count);
+            foreach (Poly2Ex item in this)
+                result.Add(new Poly2Ex(item));
+            return result;
+        }
+    }
+}

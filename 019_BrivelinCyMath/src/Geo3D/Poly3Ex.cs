@@ -1,0 +1,191 @@
+using System;
+using Brivelin.CyMath.Collections;
+using Brivelin.CyMath.Geo2D;
+using Brivelin.PrilaZo;
+
+namespace Brivelin.CyMath.Geo3D
+{
+    /// <summary>
+    /// A planar polygon with holes in threedimensional space, the counterpart of Poly2Ex: contour
+    /// 0 is the outer boundary, every later contour a hole.
+    /// </summary>
+    [Serializable]
+    public class Poly3Ex : IGeo3D, ITransformable, ICloneable, ICopyable<Poly3Ex>
+    {
+        private Poly3List contours;
+        private object tag;
+
+        public Poly3Ex()
+        {
+            contours = new Poly3List();
+        }
+
+        public Poly3Ex(Poly3 poly)
+        {
+            contours = new Poly3List();
+            contours.Add(poly);
+        }
+
+        public Poly3Ex(Poly3List polys)
+        {
+            contours = polys.Copy();
+        }
+
+        /// <summary>
+        /// Places every contour of the planar polygon at height z.
+        /// </summary>
+        public Poly3Ex(Poly2Ex poly, double z)
+        {
+            contours = new Poly3List();
+            foreach (Poly2 p in poly.Contours)
+                contours.Add(new Poly3(p, z));
+            tag = poly.Tag;
+        }
+
+        public Poly3Ex(Poly3Ex poly)
+        {
+            contours = poly.contours.Copy();
+            tag = poly.tag;
+        }
+
+        public Poly3List Contours
+        {
+            get { return contours; }
+        }
+
+        public int ContourCount
+        {
+            get { return contours.Count; }
+        }
+
+        /// <summary>
+        /// The points of the outer contour.
+        /// </summary>
+        public Vector3List Points
+        {
+            get { return contours[0].Points; }
+        }
+
+        /// <summary>
+        /// Outer area less the areas of the holes.
+        /// </summary>
+        public double Area
+        {
+            get
+            {
+                if (contours.Count < 1)
+                    return 0.0;
+                double area = contours[0].Area;
+                for (int i = 1; i < contours.Count; i++)
+                    area -= contours[i].Area;
+                return area;
+            }
+        }
+
+        public object Tag
+        {
+            get { return tag; }
+            set { tag = value; }
+        }
+
+        public void AddContour(Poly3 poly)
+        {
+            poly.Closed = true;
+            contours.Add(poly);
+        }
+
+        public void AddHole(Poly3 poly)
+        {
+            poly.Closed = true;
+            contours.Add(poly);
+        }
+
+        /// <summary>
+        /// The plane of the outer contour.
+        /// </summary>
+        public Plane GetPolygonPlane()
+        {
+            return contours[0].GetPolygonPlane();
+        }
+
+        public virtual object Clone()
+        {
+            return new Poly3Ex(this);
+        }
+
+        public void CopyValuesFrom(Poly3Ex source)
+        {
+            contours = source.contours.Copy();
+            tag = source.tag;
+        }
+
+        public void CopyValuesTo(Poly3Ex destination)
+        {
+            destination.CopyValuesFrom(this);
+        }
+
+        public void Transform(Matrix4 matrix)
+        {
+            foreach (Poly3 p in contours)
+                p.Transform(matrix);
+        }
+
+        public BBox3 GetBBox()
+        {
+            BBox3 box = contours[0].GetBBox();
+            for (int i = 1; i < contours.Count; i++)
+                box.AddBounds(contours[i].GetBBox());
+            return box;
+        }
+
+        public void Translate(Vector3 translation)
+        {
+            foreach (Poly3 p in contours)
+                p.Translate(translation);
+        }
+
+        public void Rotate(Vector3 center, Vector3 axis, double angle)
+        {
+            foreach (Poly3 p in contours)
+                p.Rotate(center, axis, angle);
+        }
+
+        public void Revert()
+        {
+            foreach (Poly3 p in contours)
+                p.Revert();
+        }
+
+        public void RemoveUnnecessaryPoints()
+        {
+            foreach (Poly3 p in contours)
+                p.RemoveUnnecessaryPoints();
+        }
+
+        /// <summary>
+        /// Projects every contour onto the given coordinate plane.
+        /// </summary>
+        public Poly2Ex Flatten(Util.PlaneType plane)
+        {
+            Poly2List list = new Poly2List(contours.Count);
+            foreach (Poly3 p in contours)
+                list.Add(p.Flatten(plane));
+            Poly2Ex result = new Poly2Ex(list);
+            result.Tag = tag;
+            return result;
+        }
+
+        /// <summary>
+        /// Maps the polygon with the matrix (usually one that lays its plane onto XY) and keeps x
+        /// and y of the mapped points.
+        /// </summary>
+        public static Poly2 ConvertInPlane(Matrix34 matrix, Poly3 poly)
+        {
+            Poly2 result = new Poly2();
+            foreach (Vector3 v in poly.Points)
+                result.Points.Add(matrix.MultPointUV(v));
+            result.Closed = poly.Closed;
+            return result;
+        }
+    }
+}

@@ -1,0 +1,11 @@
+namespace Brivelin.CyMath
+{
+    /// <summary>
+    /// Outcome of TextCalculator.Calculate.
+    /// </summary>
+    public enum TextCalculatorResult
+    {
+        Ok,
+        UnknownError
+    }
+}
