@@ -3,7 +3,6 @@ using System.Runtime.Serialization;
 using Brivelin.PrilaZo;
 using Geo2D = Brivelin.CyMath.Geo2D;
 
-using A = YY.B;
 namespace Brivelin.CyMath.Geo3D
 {
 	/// <summary>

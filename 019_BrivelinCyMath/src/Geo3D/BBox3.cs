@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using System.Runtime.Serialization;
 using Brivelin.PrilaZo;
 
-using A = YY.B;
 namespace Brivelin.CyMath.Geo3D
 {
 	/// <summary>

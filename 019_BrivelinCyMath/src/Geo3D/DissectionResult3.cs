@@ -4,7 +4,6 @@ using Brivelin.PrilaZo;
 using Geo2D=Brivelin.CyMath.Geo2D;
 using C=Brivelin.CyMath.Collections;
 
-using A = YY.B;
 namespace Brivelin.CyMath.Geo3D
 {
 	/// <summary>
