@@ -36,6 +36,15 @@ namespace Brivelin.CyMath
             Array.Copy(source.m, m, 12);
         }
 
+        /// <summary>
+        /// The frame of the direction p1→p2: local to world, or with inverted world to local
+        /// (FromTwoPoints / FromTwoPointsInvers).
+        /// </summary>
+        public Matrix34(Vector3 p1, Vector3 p2, bool inverted)
+            : this(inverted ? FromTwoPointsInvers(p1, p2) : FromTwoPoints(p1, p2))
+        {
+        }
+
         #endregion
 
         #region Properties

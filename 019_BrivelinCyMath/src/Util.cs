@@ -921,6 +921,8 @@ namespace Brivelin.CyMath {
 		#region Constants
 		public const double PI = 3.1415926535897932384626433832795;
 		public const double TwoPI = 2 * PI;
+		public const double TwoPi = TwoPI;
+		public const double TwoPiD4 = TwoPI / 4;
 		public const double FourPI = 4 * PI;
 		public const double SquaredPI = PI * PI;
 		public const double HalfPI = .5 * PI;

@@ -59,6 +59,21 @@ namespace Brivelin.CyMath
             tag = vSrc.Tag;
         }
 
+        /// <summary>
+        /// Projects along the given axis onto the other two, as Poly3 does: X gives (y, z),
+        /// Y gives (x, z), Z gives (x, y).
+        /// </summary>
+        public Vector2(Vector3 vSrc, Util.AxisType axis)
+        {
+            switch (axis)
+            {
+                case Util.AxisType.XAxis: x = vSrc.y; y = vSrc.z; break;
+                case Util.AxisType.YAxis: x = vSrc.x; y = vSrc.z; break;
+                default: x = vSrc.x; y = vSrc.y; break;
+            }
+            tag = vSrc.Tag;
+        }
+
         public Vector2(PointF p)
             : this(p.X, p.Y) { }
 
@@ -144,6 +159,11 @@ namespace Brivelin.CyMath
         {
             this.x = x;
             this.y = y;
+        }
+
+        public void Set(double x, double y)
+        {
+            SetValues(x, y);
         }
 
         #endregion
@@ -468,6 +488,22 @@ namespace Brivelin.CyMath
             return (b.x - a.x) * (y - a.y) - (b.y - a.y) * (x - a.x) > 0.0;
         }
 
+        /// <summary>
+        /// The side of the directed line a→b this point lies on; within 1e-5 of the line is Collinear.
+        /// </summary>
+        public Util.VectorSide GetLocation(Vector2 a, Vector2 b)
+        {
+            double cross = (b.x - a.x) * (y - a.y) - (b.y - a.y) * (x - a.x);
+            double length = GetDistanceTo(a, b);
+            if (Math.Abs(cross) <= 1e-5 * length)
+                return Util.VectorSide.Collinear;
+            if (cross > 0.0)
+                return Util.VectorSide.LeftSide;
+            if (cross < 0.0)
+                return Util.VectorSide.RightSide;
+            return Util.VectorSide.Collinear;
+        }
+
         public bool OnLineSegment(Vector2 a, Vector2 b)
         {
             return OnLineSegment(a, b, true);
@@ -542,15 +578,14 @@ namespace Brivelin.CyMath
         }
 
         /// <summary>
-        /// Angle in radians at p2 between the legs to p1 and p3, measured counter-clockwise from
-        /// p2→p1 to p2→p3, in 0..2π.
+        /// Angle in radians at p1 (the vertex, as the callers pass it) from the ray p1→p2 to the
+        /// ray p1→p3, counter-clockwise positive, in -π..π.
         /// </summary>
         public static double AngleBetweenThreePoints(Vector2 p1, Vector2 p2, Vector2 p3)
         {
-            double a = Math.Atan2(p3.y - p2.y, p3.x - p2.x) - Math.Atan2(p1.y - p2.y, p1.x - p2.x);
-            if (a < 0.0)
-                a += 2.0 * Math.PI;
-            return a;
+            double ax = p2.x - p1.x, ay = p2.y - p1.y;
+            double bx = p3.x - p1.x, by = p3.y - p1.y;
+            return Math.Atan2(ax * by - ay * bx, ax * bx + ay * by);
         }
 
         /// <summary>
@@ -601,6 +636,19 @@ namespace Brivelin.CyMath
         public static bool operator !=(Vector2 vl, Vector2 vr)
         {
             return !(vl == vr);
+        }
+
+        /// <summary>
+        /// The order of CompareTo (x before y), so a sorted list can be binary searched.
+        /// </summary>
+        public static bool operator <(Vector2 vl, Vector2 vr)
+        {
+            return vl.CompareTo(vr) < 0;
+        }
+
+        public static bool operator >(Vector2 vl, Vector2 vr)
+        {
+            return vl.CompareTo(vr) > 0;
         }
 
         public static Vector2 operator -(Vector2 v)

@@ -580,7 +580,7 @@ public class Line2List : ILine2List, ICloneable
 			// A point lying on the infinite line through the segment is measured to the nearer end
 			// point instead of by perpendicular distance; the projection parameter p decides which
 			// end, 0.5 or less picking p1.
-			if (point.GetLocation(line2.p1, line2.p2) == ToolLocation.On)
+			if (point.GetLocation(line2.p1, line2.p2) == Util.VectorSide.Collinear)
 			{
 				double p = 0.0;
 				bool value = line2.OnLineSegment(point, 1E-05, out p);

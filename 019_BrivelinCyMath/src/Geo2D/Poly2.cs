@@ -324,6 +324,44 @@ namespace Brivelin.CyMath.Geo2D
             return Poly2.ConvexHull(pointList);
         }
 
+        /// <summary>
+        /// Generates the convex hull of a set of points: a closed counter-clockwise polygon of
+        /// copies of the outermost points; points on the hull's edges are left out.
+        /// </summary>
+        public static Poly2 ConvexHull(Vector2List points)
+        {
+            if (points == null)
+                throw new BaseArgumentNullException("points");
+
+            // Monotone chain: sort by x then y, build the lower and the upper chain.
+            Vector2[] sorted = new Vector2[points.Count];
+            points.CopyTo(sorted, 0);
+            Array.Sort(sorted);
+
+            Vector2[] hull = new Vector2[2 * sorted.Length];
+            int k = 0;
+            for (int i = 0; i < sorted.Length; i++)
+            {
+                while (k >= 2 && (hull[k - 1] - hull[k - 2]).CrossProduct(sorted[i] - hull[k - 2]) <= 0.0)
+                    k--;
+                hull[k++] = sorted[i];
+            }
+            for (int i = sorted.Length - 2, lower = k + 1; i >= 0; i--)
+            {
+                while (k >= lower && (hull[k - 1] - hull[k - 2]).CrossProduct(sorted[i] - hull[k - 2]) <= 0.0)
+                    k--;
+                hull[k++] = sorted[i];
+            }
+
+            Poly2 result = new Poly2();
+            // The last point repeats the first, except for a single input point.
+            int count = (sorted.Length > 1) ? k - 1 : k;
+            for (int i = 0; i < count; i++)
+                result.points.Add(new Vector2(hull[i]));
+            result.closed = true;
+            return result;
+        }
+
         #endregion
 
         #region Geometrical operations
@@ -2300,7 +2338,7 @@ namespace Brivelin.CyMath.Geo2D
                 }
                 catch (SystemException e)
                 {
-                    Logging.Log(this, "Poly2::IsValid", e.Message, LoggingType.Exception);
+                    Logging.Log(this, "Poly2::IsValid", e.Message, LoggingType.ExceptionCaught);
                     return false;
                 }
 

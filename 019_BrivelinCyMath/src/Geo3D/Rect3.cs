@@ -25,6 +25,16 @@ namespace Brivelin.CyMath.Geo3D
             tag = rect.Tag;
         }
 
+        /// <summary>
+        /// The corners are taken by reference: left bottom, left top, right top.
+        /// </summary>
+        public Rect3(Vector3 p1, Vector3 p2, Vector3 p3)
+        {
+            leftBottom = p1;
+            leftTop = p2;
+            rightTop = p3;
+        }
+
         public Rect3(Rect3 rect)
         {
             leftBottom = new Vector3(rect.leftBottom);

@@ -95,6 +95,83 @@ namespace Brivelin.CyMath.Geo3D
         }
 
         /// <summary>
+        /// False when two of the points are near equal, as Triangle2.IsValid.
+        /// </summary>
+        public bool IsValid
+        {
+            get { return !p1.NearEqual(p2) && !p2.NearEqual(p3) && !p3.NearEqual(p1); }
+        }
+
+        /// <summary>
+        /// The number of points of this triangle near equal to a point of the other
+        /// (Triangle2.CountSharedPoints).
+        /// </summary>
+        internal int YL(Triangle3 other)
+        {
+            int count = 0;
+            foreach (Vector3 p in new Vector3[] { p1, p2, p3 })
+            {
+                if (p.NearEqual(other.p1) || p.NearEqual(other.p2) || p.NearEqual(other.p3))
+                    count++;
+            }
+            return count;
+        }
+
+        /// <summary>
+        /// The rectangle of this triangle and the other when both have a right angle at their
+        /// unshared point, else null (Triangle2.CreateRectWith).
+        /// </summary>
+        internal Rect3 gu(Triangle3 other)
+        {
+            int x = UnsharedCorner(other);
+            int y = other.UnsharedCorner(this);
+            if (x == 0 || y == 0)
+                return null;
+            if (!Util.NearEqual(GetAngleAt(x), Math.PI / 2.0) || !Util.NearEqual(other.GetAngleAt(y), Math.PI / 2.0))
+                return null;
+            // The right-angle corner goes into the left-top slot, its neighbours beside it.
+            switch (x)
+            {
+                case 1:
+                    return new Rect3(p2, p1, p3);
+                case 2:
+                    return new Rect3(p1, p2, p3);
+                default:
+                    return new Rect3(p1, p3, p2);
+            }
+        }
+
+        /// <summary>
+        /// The first corner (1..3) near equal to no point of the other triangle, 0 if none.
+        /// </summary>
+        private int UnsharedCorner(Triangle3 other)
+        {
+            Vector3[] corners = { p1, p2, p3 };
+            for (int i = 0; i < 3; i++)
+            {
+                if (!corners[i].NearEqual(other.p1) && !corners[i].NearEqual(other.p2) && !corners[i].NearEqual(other.p3))
+                    return i + 1;
+            }
+            return 0;
+        }
+
+        /// <summary>
+        /// The angle at corner 1, 2 or 3 between the edges to the two other corners.
+        /// </summary>
+        private double GetAngleAt(int index)
+        {
+            switch (index)
+            {
+                case 1:
+                    return (p2 - p1).GetAngleTo(p3 - p1);
+                case 2:
+                    return (p1 - p2).GetAngleTo(p3 - p2);
+                default:
+                    return (p1 - p3).GetAngleTo(p2 - p3);
+            }
+        }
+
+        /// <summary>
         /// A closed polygon of copies of the three points.
         /// </summary>
         public Poly3 CreatePolygon()

@@ -8,6 +8,12 @@ namespace Brivelin.PrilaZo
 	/// </summary>
 	public class BaseNotSupportedException : BaseException
 	{
+		/// <summary>The message for a change of a read-only collection.</summary>
+		public const string ReadOnly = "The collection is read-only.";
+
+		/// <summary>The message for an item already in a collection that takes each item once.</summary>
+		public const string ParameterDuplicated = "The item is already in the collection.";
+
 		#region Constructors
 
 		/// <summary>
