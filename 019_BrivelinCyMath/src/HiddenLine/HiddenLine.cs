@@ -4,7 +4,17 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.HiddenLine.Tools;
 using Brivelin.PrilaZo;
 using A;
-using K;
+using Brivelin.CyMath.HiddenLine.Internal;
+using DoubleList = Brivelin.CyMath.Collections.DoubleList;
+using XQ = Brivelin.CyMath.HiddenLine.Internal.IndexedValue;
+using LU = Brivelin.CyMath.HiddenLine.Internal.VertexIndex;
+using SQ = Brivelin.CyMath.HiddenLine.Internal.Face;
+using ZU = Brivelin.CyMath.HiddenLine.Internal.FaceBounds;
+using NQ = Brivelin.CyMath.HiddenLine.Internal.Segment3;
+using FQ = Brivelin.CyMath.HiddenLine.Internal.FaceList;
+using MU = Brivelin.CyMath.HiddenLine.Internal.VisSegList;
+using PU = Brivelin.CyMath.HiddenLine.Internal.VisSegGroupList;
+using JU = Brivelin.CyMath.HiddenLine.Internal.VisSeg;
 
 namespace Brivelin.CyMath.HiddenLine
 {
@@ -204,7 +214,7 @@ namespace Brivelin.CyMath.HiddenLine
 				{
 					for (i = gap; i < count; i++)
 					{
-						for (j = i - gap; j >= 0 && items[j].cf > items[j + gap].cf; j -= gap)
+						for (j = i - gap; j >= 0 && items[j].Value > items[j + gap].Value; j -= gap)
 						{
 							swap = items[j];
 							items[j] = items[j + gap];
@@ -212,19 +222,19 @@ namespace Brivelin.CyMath.HiddenLine
 						}
 					}
 				}
-				double current = items[0].cf;
+				double current = items[0].Value;
 				j = 0;
 				for (i = 0; i < count; i++)
 				{
 					// Runs are measured from the run's first value, not from the neighbouring
 					// value, so a chain of small steps cannot drift past br.
-					if (Math.Abs(current - items[i].cf) > br)
+					if (Math.Abs(current - items[i].Value) > br)
 					{
-						current = items[i].cf;
+						current = items[i].Value;
 						j = i;
 					}
 					values[i] = current;
-					indexMap[items[i].L] = j;
+					indexMap[items[i].Index] = j;
 				}
 				current = (origin = values[0]);
 				for (i = 0; i < count; i++)
@@ -246,7 +256,7 @@ namespace Brivelin.CyMath.HiddenLine
 		/// Example: used slots 0, 2 and 5 become 0, 1 and 2, and values keeps only those three
 		/// entries.
 		/// </summary>
-		private bool RemapCoordinates(YQ axis, int[] indexMap, ref DoubleList values)
+		private bool RemapCoordinates(Util.AxisType axis, int[] indexMap, ref DoubleList values)
 		{
 			try
 			{
@@ -261,36 +271,36 @@ namespace Brivelin.CyMath.HiddenLine
 				}
 				switch (axis)
 				{
-				case YQ.L:
+				case Util.AxisType.XAxis:
 					for (i = 0; i < faceCount; i++)
 					{
 						SQ face = bk[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
-							face.cl[j].cu = indexMap[face.cl[j].cu];
-							used[face.cl[j].cu] = 1;
+							face.cl[j].X = indexMap[face.cl[j].X];
+							used[face.cl[j].X] = 1;
 						}
 					}
 					break;
-				case YQ.M:
+				case Util.AxisType.YAxis:
 					for (i = 0; i < faceCount; i++)
 					{
 						SQ face = bk[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
-							face.cl[j].M = indexMap[face.cl[j].M];
-							used[face.cl[j].M] = 1;
+							face.cl[j].Y = indexMap[face.cl[j].Y];
+							used[face.cl[j].Y] = 1;
 						}
 					}
 					break;
-				case YQ.P:
+				case Util.AxisType.ZAxis:
 					for (i = 0; i < faceCount; i++)
 					{
 						SQ face = bk[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
-							face.cl[j].P = indexMap[face.cl[j].P];
-							used[face.cl[j].P] = 1;
+							face.cl[j].Z = indexMap[face.cl[j].Z];
+							used[face.cl[j].Z] = 1;
 						}
 					}
 					break;
@@ -306,33 +316,33 @@ namespace Brivelin.CyMath.HiddenLine
 				}
 				switch (axis)
 				{
-				case YQ.L:
+				case Util.AxisType.XAxis:
 					for (i = 0; i < faceCount; i++)
 					{
 						SQ face = bk[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
-							face.cl[j].cu = used[face.cl[j].cu];
+							face.cl[j].X = used[face.cl[j].X];
 						}
 					}
 					break;
-				case YQ.M:
+				case Util.AxisType.YAxis:
 					for (i = 0; i < faceCount; i++)
 					{
 						SQ face = bk[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
-							face.cl[j].M = used[face.cl[j].M];
+							face.cl[j].Y = used[face.cl[j].Y];
 						}
 					}
 					break;
-				case YQ.P:
+				case Util.AxisType.ZAxis:
 					for (i = 0; i < faceCount; i++)
 					{
 						SQ face = bk[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
-							face.cl[j].P = used[face.cl[j].P];
+							face.cl[j].Z = used[face.cl[j].Z];
 						}
 					}
 					break;
@@ -371,17 +381,17 @@ namespace Brivelin.CyMath.HiddenLine
 						corners[i] = new LU(face.cl[i]);
 					}
 					start = 0;
-					LU.L(lowest, corners[0]);
+					LU.Copy(lowest, corners[0]);
 					for (i = 1; i < face.cl.Length; i++)
 					{
-						if (corners[i].cu < lowest.cu)
+						if (corners[i].X < lowest.X)
 						{
-							LU.L(lowest, corners[i]);
+							LU.Copy(lowest, corners[i]);
 							start = i;
 						}
-						else if (corners[i].cu == lowest.cu && corners[i].M < lowest.M)
+						else if (corners[i].X == lowest.X && corners[i].Y < lowest.Y)
 						{
-							LU.L(lowest, corners[i]);
+							LU.Copy(lowest, corners[i]);
 							start = i;
 						}
 					}
@@ -389,17 +399,17 @@ namespace Brivelin.CyMath.HiddenLine
 					{
 						continue;
 					}
-					flags = face.cj & 0x10;
+					flags = face.Index & 0x10;
 					for (i = 0; i < face.cl.Length; i++)
 					{
 						int source = (i + start) % face.cl.Length;
-						LU.L(face.cl[i], corners[source]);
-						if ((edgeMasks[source] & face.cj) != 0)
+						LU.Copy(face.cl[i], corners[source]);
+						if ((edgeMasks[source] & face.Index) != 0)
 						{
 							flags += 1 << i;
 						}
 					}
-					face.cj = flags;
+					face.Index = flags;
 				}
 			}
 			catch (Exception exception)
@@ -430,12 +440,12 @@ namespace Brivelin.CyMath.HiddenLine
 						corners[i] = new LU(face.cl[i]);
 					}
 					start = 0;
-					LU.L(lowest, corners[0]);
+					LU.Copy(lowest, corners[0]);
 					for (i = 1; i < face.cl.Length; i++)
 					{
-						if (corners[i].P < lowest.P)
+						if (corners[i].Z < lowest.Z)
 						{
-							LU.L(lowest, corners[i]);
+							LU.Copy(lowest, corners[i]);
 							start = i;
 						}
 					}
@@ -443,17 +453,17 @@ namespace Brivelin.CyMath.HiddenLine
 					{
 						continue;
 					}
-					flags = face.cj & 0x10;
+					flags = face.Index & 0x10;
 					for (i = 0; i < face.cl.Length; i++)
 					{
 						int source = (i + start) % face.cl.Length;
-						LU.L(face.cl[i], corners[source]);
-						if ((edgeMasks[source] & face.cj) != 0)
+						LU.Copy(face.cl[i], corners[source]);
+						if ((edgeMasks[source] & face.Index) != 0)
 						{
 							flags += 1 << i;
 						}
 					}
-					face.cj = flags;
+					face.Index = flags;
 				}
 			}
 			catch (Exception exception)
@@ -482,22 +492,22 @@ namespace Brivelin.CyMath.HiddenLine
 				{
 					for (i = gap; i < bk.Count; i++)
 					{
-						for (j = i - gap; j >= 0 && bk[j].cl[0].cu > bk[j + gap].cl[0].cu; j -= gap)
+						for (j = i - gap; j >= 0 && bk[j].cl[0].X > bk[j + gap].cl[0].X; j -= gap)
 						{
 							swap = new SQ(bk[j]);
-							SQ.L(bk[j], bk[j + gap]);
-							SQ.L(bk[j + gap], swap);
+							SQ.Copy(bk[j], bk[j + gap]);
+							SQ.Copy(bk[j + gap], swap);
 						}
 					}
 				}
 				groupStarts.Add(0);
-				currentX = bk[0].cl[0].cu;
+				currentX = bk[0].cl[0].X;
 				for (i = 0; i < bk.Count; i++)
 				{
 					SQ face = bk[i];
-					if (face.cl[0].cu > currentX)
+					if (face.cl[0].X > currentX)
 					{
-						currentX = face.cl[0].cu;
+						currentX = face.cl[0].X;
 						groupStarts.Add(i);
 					}
 				}
@@ -526,11 +536,11 @@ namespace Brivelin.CyMath.HiddenLine
 				{
 					for (i = gap; i < count; i++)
 					{
-						for (int j = i - gap + first; j >= first && bk[j].cl[0].P > bk[j + gap].cl[0].P; j -= gap)
+						for (int j = i - gap + first; j >= first && bk[j].cl[0].Z > bk[j + gap].cl[0].Z; j -= gap)
 						{
 							SQ swap = new SQ(bk[j]);
-							SQ.L(bk[j], bk[j + gap]);
-							SQ.L(bk[j + gap], swap);
+							SQ.Copy(bk[j], bk[j + gap]);
+							SQ.Copy(bk[j + gap], swap);
 						}
 					}
 				}
@@ -565,7 +575,7 @@ namespace Brivelin.CyMath.HiddenLine
 
 		internal Vector3 L(LU vertex)
 		{
-			return new Vector3(bh[vertex.cu], bi[vertex.M], bj[vertex.P]);
+			return new Vector3(bh[vertex.X], bi[vertex.Y], bj[vertex.Z]);
 		}
 
 		private bool AddSegment(LU start, LU end, int faceIndex, int directionIndex)
@@ -573,12 +583,12 @@ namespace Brivelin.CyMath.HiddenLine
 			newSegments = new NQ
 			{
 				ce = ((newSegments != null) ? newSegments : null),
-				cb = faceIndex,
-				M = directionIndex,
-				P = L(start),
-				T = L(end)
+				Index = faceIndex,
+				Mark = directionIndex,
+				Start = L(start),
+				End = L(end)
 			};
-			newSegments.L();
+			newSegments.UpdateBounds();
 			return true;
 		}
 
@@ -587,12 +597,12 @@ namespace Brivelin.CyMath.HiddenLine
 			NQ segment = new NQ
 			{
 				ce = null,
-				cb = source.cb,
-				M = source.M,
-				P = new Vector3(start),
-				T = new Vector3(end)
+				Index = source.Index,
+				Mark = source.Mark,
+				Start = new Vector3(start),
+				End = new Vector3(end)
 			};
-			segment.L();
+			segment.UpdateBounds();
 			return segment;
 		}
 
@@ -709,23 +719,23 @@ namespace Brivelin.CyMath.HiddenLine
 		/// crossing point lies above the face plane by more than -bu, the face cannot hide anything
 		/// here. Otherwise the part of the segment between the crossings is cut away. Depending on
 		/// where the ends fall, this shortens the segment, replaces it, marks it for removal with
-		/// cb = -1, or splits it and links the new tail after it.
+		/// Index = -1, or splits it and links the new tail after it.
 		/// </summary>
 		private bool ClipSegment(bool startBehind, bool endBehind, Vector3 enter, Vector3 exit, SQ face, ref NQ segment, out int added)
 		{
 			added = 0;
 			double lower = 0.0;
 			double upper = 1.0;
-			double enterDepth = enter.z - face.ck.ZCoordinate(enter);
-			double exitDepth = exit.z - face.ck.ZCoordinate(exit);
+			double enterDepth = enter.z - face.Plane.ZCoordinate(enter);
+			double exitDepth = exit.z - face.Plane.ZCoordinate(exit);
 			bool enterAbove = enterDepth > 0.0 - bu;
 			bool exitAbove = exitDepth > 0.0 - bu;
 			if (!enterAbove && !exitAbove)
 			{
 				return true;
 			}
-			Vector3 start = new Vector3(segment.P);
-			Vector3 end = new Vector3(segment.T);
+			Vector3 start = new Vector3(segment.Start);
+			Vector3 end = new Vector3(segment.End);
 			double startParam = GetParameter(enter, exit, start);
 			double endParam = GetParameter(enter, exit, end);
 			if ((startParam <= lower && endParam <= lower) || (startParam >= upper && endParam >= upper))
@@ -737,7 +747,7 @@ namespace Brivelin.CyMath.HiddenLine
 			// and left untouched.
 			if (!startBehind && endBehind)
 			{
-				Vector3 pierce = face.ck.RayIntersection(start, bl[segment.M], bt);
+				Vector3 pierce = face.Plane.RayIntersection(start, bl[segment.Mark], bt);
 				if (pierce != null)
 				{
 					endParam = GetParameter(enter, exit, pierce);
@@ -761,18 +771,18 @@ namespace Brivelin.CyMath.HiddenLine
 					}
 					if (SamePoint(start, pierce))
 					{
-						segment.P = pierce;
+						segment.Start = pierce;
 						if (SamePoint(end, pierce))
 						{
-							segment.cb = -1;
+							segment.Index = -1;
 						}
 						else
 						{
-							segment.L();
+							segment.UpdateBounds();
 						}
 						return true;
 					}
-					segment.T.CopyValuesFrom(pierce);
+					segment.End.CopyValuesFrom(pierce);
 					if (!SamePoint(end, pierce))
 					{
 						added = 1;
@@ -784,7 +794,7 @@ namespace Brivelin.CyMath.HiddenLine
 						NQ following = segment.ce;
 						segment.ce = rest;
 						rest.ce = following;
-						segment.L();
+						segment.UpdateBounds();
 					}
 					end.CopyValuesFrom(pierce);
 				}
@@ -798,7 +808,7 @@ namespace Brivelin.CyMath.HiddenLine
 			{
 				if (endParam >= lower && endParam <= upper)
 				{
-					segment.cb = -1;
+					segment.Index = -1;
 					return true;
 				}
 				if (endParam <= lower)
@@ -807,11 +817,11 @@ namespace Brivelin.CyMath.HiddenLine
 				}
 				if (SamePoint(end, point))
 				{
-					segment.cb = -1;
+					segment.Index = -1;
 					return true;
 				}
-				segment.P = point;
-				segment.L();
+				segment.Start = point;
+				segment.UpdateBounds();
 				return true;
 			}
 			if (endParam >= lower && endParam <= upper)
@@ -822,11 +832,11 @@ namespace Brivelin.CyMath.HiddenLine
 				}
 				if (SamePoint(start, point))
 				{
-					segment.cb = -1;
+					segment.Index = -1;
 					return true;
 				}
-				segment.T = point;
-				segment.L();
+				segment.End = point;
+				segment.UpdateBounds();
 				return true;
 			}
 			Vector3 first = new Vector3(enter);
@@ -838,19 +848,19 @@ namespace Brivelin.CyMath.HiddenLine
 			}
 			if (!SamePoint(start, first))
 			{
-				segment.T = first;
-				segment.L();
+				segment.End = first;
+				segment.UpdateBounds();
 			}
 			else
 			{
 				if (SamePoint(end, second))
 				{
-					segment.cb = -1;
+					segment.Index = -1;
 				}
 				else
 				{
-					segment.P = second;
-					segment.L();
+					segment.Start = second;
+					segment.UpdateBounds();
 				}
 				return true;
 			}
@@ -876,12 +886,12 @@ namespace Brivelin.CyMath.HiddenLine
 		private bool ClipSegmentByFace(bool startBehind, bool endBehind, ZU face, ref NQ segment, ref int added)
 		{
 			NQ current = segment;
-			if (current.cd.x < face.cr.x - br || current.cc.x > face.cs.x + br || current.cd.y < face.cr.y - br || current.cc.y > face.cs.y + br)
+			if (current.Max.x < face.Min.x - br || current.Min.x > face.Max.x + br || current.Max.y < face.Min.y - br || current.Min.y > face.Max.y + br)
 			{
 				return true;
 			}
-			Vector3 start = new Vector3(current.P);
-			SQ polygon = bk[face.cp];
+			Vector3 start = new Vector3(current.Start);
+			SQ polygon = bk[face.FaceIndex];
 			int edgeCount = polygon.cl.Length;
 			int hits = 0;
 			Vector3 intersection = null;
@@ -900,9 +910,9 @@ namespace Brivelin.CyMath.HiddenLine
 				{
 					next = 0;
 				}
-				Vector3 edgeStart = polygon.L(i);
-				Vector3 edgeEnd = polygon.L(next);
-				IntersectionKind kind = IntersectEdge(start, bl[current.M], edgeStart, bl[face.cq[i]], edgeEnd, out intersection);
+				Vector3 edgeStart = polygon.GetVertex(i);
+				Vector3 edgeEnd = polygon.GetVertex(next);
+				IntersectionKind kind = IntersectEdge(start, bl[current.Mark], edgeStart, bl[face.EdgeIndices[i]], edgeEnd, out intersection);
 				if (kind != IntersectionKind.None)
 				{
 					hits++;
@@ -935,8 +945,8 @@ namespace Brivelin.CyMath.HiddenLine
 				// expects.
 				if (startBehind)
 				{
-					current.P = new Vector3(current.T);
-					current.T = start;
+					current.Start = new Vector3(current.End);
+					current.End = start;
 					startBehind = false;
 					endBehind = true;
 				}
@@ -978,7 +988,7 @@ namespace Brivelin.CyMath.HiddenLine
 			int faceGuard = 0;
 			while (face != null)
 			{
-				int faceIndex = face.cp;
+				int faceIndex = face.FaceIndex;
 				faceGuard++;
 				if (faceGuard > 100000)
 				{
@@ -995,7 +1005,7 @@ namespace Brivelin.CyMath.HiddenLine
 					{
 						break;
 					}
-					if (current.cb == faceIndex || !(current.cd.z > face.cr.z))
+					if (current.Index == faceIndex || !(current.Max.z > face.Min.z))
 					{
 						previous = current;
 						current = previous.ce;
@@ -1003,8 +1013,8 @@ namespace Brivelin.CyMath.HiddenLine
 					}
 					added = 0;
 					SQ polygon = bk[faceIndex];
-					double startDepth = current.P.z - polygon.ck.ZCoordinate(current.P);
-					double endDepth = current.T.z - polygon.ck.ZCoordinate(current.T);
+					double startDepth = current.Start.z - polygon.Plane.ZCoordinate(current.Start);
+					double endDepth = current.End.z - polygon.Plane.ZCoordinate(current.End);
 					// When both ends are below the plane by less than bu, the face is not tested
 					// against this segment.
 					bool startBehind = startDepth < bu;
@@ -1015,7 +1025,7 @@ namespace Brivelin.CyMath.HiddenLine
 						{
 							return false;
 						}
-						if (current.cb == -1)
+						if (current.Index == -1)
 						{
 							RemoveSegment(ref segments, ref current, ref previous);
 							segmentCount--;
@@ -1062,26 +1072,26 @@ namespace Brivelin.CyMath.HiddenLine
 			newSegmentCount = 0;
 			while (face != null)
 			{
-				SQ polygon = bk[face.cp];
+				SQ polygon = bk[face.FaceIndex];
 				for (int i = 0; i < polygon.cl.Length; i++)
 				{
-					if ((edgeMasks[i] & polygon.cj) == 0)
+					if ((edgeMasks[i] & polygon.Index) == 0)
 					{
 						continue;
 					}
 					int next = (i + 1) % polygon.cl.Length;
 					LU edgeStart = polygon.cl[i];
 					LU edgeEnd = polygon.cl[next];
-					if (edgeStart.cu != edgeEnd.cu || edgeStart.M != edgeEnd.M)
+					if (edgeStart.X != edgeEnd.X || edgeStart.Y != edgeEnd.Y)
 					{
-						if (!AddSegment(edgeStart, edgeEnd, face.cp, face.cq[i]))
+						if (!AddSegment(edgeStart, edgeEnd, face.FaceIndex, face.EdgeIndices[i]))
 						{
 							return false;
 						}
 						newSegmentCount++;
 					}
 				}
-				if (polygon.ck != null && (polygon.cj & 0x10) != 0 && Math.Abs(polygon.ck.n.z) > br)
+				if (polygon.Plane != null && (polygon.Index & 0x10) != 0 && Math.Abs(polygon.Plane.n.z) > br)
 				{
 					previous = face;
 					face = previous.ct;
@@ -1099,8 +1109,8 @@ namespace Brivelin.CyMath.HiddenLine
 
 		private bool EmitSegment(NQ segment)
 		{
-			SQ face = bk[segment.cb];
-			bm.M(new JU(segment, face.ci));
+			SQ face = bk[segment.Index];
+			bm.AddItem(new JU(segment, face.Tag));
 			return true;
 		}
 
@@ -1134,7 +1144,7 @@ namespace Brivelin.CyMath.HiddenLine
 			NQ previousSegment = null;
 			while (face != null)
 			{
-				if (face.cs.x <= sweepX)
+				if (face.Max.x <= sweepX)
 				{
 					RemoveFace(ref activeFaces, ref face, ref previousFace);
 					activeFaceCount--;
@@ -1153,7 +1163,7 @@ namespace Brivelin.CyMath.HiddenLine
 			}
 			while (segment != null)
 			{
-				if (segment.cd.x <= sweepX)
+				if (segment.Max.x <= sweepX)
 				{
 					if (!EmitSegment(segment))
 					{
@@ -1193,7 +1203,7 @@ namespace Brivelin.CyMath.HiddenLine
 				{
 					// sweepX sits bu left of the group's x, so geometry that only touches the new
 					// group is not retired too early.
-					double sweepX = bk[groupStarts[i]].gt(0) - bu;
+					double sweepX = bk[groupStarts[i]].GetX(0) - bu;
 					NormalizeFaceStartByZ(groupStarts[i], groupStarts[i + 1]);
 					newFaceCount = groupStarts[i + 1] - groupStarts[i];
 					if (newFaceCount > 1)
@@ -1236,7 +1246,7 @@ namespace Brivelin.CyMath.HiddenLine
 			}
 		}
 
-		private bool CompactAxis(YQ axis)
+		private bool CompactAxis(Util.AxisType axis)
 		{
 			int count = vertexCount;
 			int[] indexMap = new int[count];
@@ -1244,15 +1254,15 @@ namespace Brivelin.CyMath.HiddenLine
 			DoubleList values = null;
 			switch (axis)
 			{
-			case YQ.L:
+			case Util.AxisType.XAxis:
 				sorted = SortCoordinates(count, bh, indexMap, ref bv.x);
 				values = bh;
 				break;
-			case YQ.M:
+			case Util.AxisType.YAxis:
 				sorted = SortCoordinates(count, bi, indexMap, ref bv.y);
 				values = bi;
 				break;
-			case YQ.P:
+			case Util.AxisType.ZAxis:
 				sorted = SortCoordinates(count, bj, indexMap, ref bv.z);
 				values = bj;
 				break;
@@ -1267,15 +1277,15 @@ namespace Brivelin.CyMath.HiddenLine
 			}
 			switch (axis)
 			{
-			case YQ.L:
+			case Util.AxisType.XAxis:
 				bh.Clear();
 				bh = values;
 				break;
-			case YQ.M:
+			case Util.AxisType.YAxis:
 				bi.Clear();
 				bi = values;
 				break;
-			case YQ.P:
+			case Util.AxisType.ZAxis:
 				bj.Clear();
 				bj = values;
 				break;
@@ -1285,15 +1295,15 @@ namespace Brivelin.CyMath.HiddenLine
 
 		private bool CompactCoordinates()
 		{
-			if (!CompactAxis(YQ.L))
+			if (!CompactAxis(Util.AxisType.XAxis))
 			{
 				return false;
 			}
-			if (!CompactAxis(YQ.M))
+			if (!CompactAxis(Util.AxisType.YAxis))
 			{
 				return false;
 			}
-			if (!CompactAxis(YQ.P))
+			if (!CompactAxis(Util.AxisType.ZAxis))
 			{
 				return false;
 			}
@@ -1302,7 +1312,7 @@ namespace Brivelin.CyMath.HiddenLine
 			{
 				while (enumerator.MoveNext())
 				{
-					((SQ)enumerator.Current).M();
+					((SQ)enumerator.Current).ComputePlane();
 				}
 			}
 			finally
@@ -1324,15 +1334,15 @@ namespace Brivelin.CyMath.HiddenLine
 				while (enumerator.MoveNext())
 				{
 					JU segment = (JU)enumerator.Current;
-					hVisSegGroup group = groups.U(segment.L);
+					hVisSegGroup group = groups.FindByTag(segment.Source);
 					if (group != null)
 					{
-						group.db.M(segment);
+						group.Segments.Add(segment);
 					}
 					else
 					{
-						(group = new hVisSegGroup(this)).db.M(segment);
-						groups.M(group);
+						(group = new hVisSegGroup(this)).Segments.Add(segment);
+						groups.AddItem(group);
 					}
 				}
 			}
@@ -1361,7 +1371,7 @@ namespace Brivelin.CyMath.HiddenLine
 				}
 				foreach (JU segment in bm)
 				{
-					Poly2List value = getPolyLinesFromTagHandler(this, segment.L);
+					Poly2List value = getPolyLinesFromTagHandler(this, segment.Source);
 					if (value != null)
 					{
 						poly2List.AddRange(value);
@@ -1404,21 +1414,21 @@ namespace Brivelin.CyMath.HiddenLine
 				SQ face = new SQ(this, 3);
 				if (!transparent)
 				{
-					face.cj |= 16;
+					face.Index |= 16;
 				}
 				if (visible12)
 				{
-					face.cj |= 1;
+					face.Index |= 1;
 				}
 				if (visible23)
 				{
-					face.cj |= 2;
+					face.Index |= 2;
 				}
 				if (visible31)
 				{
-					face.cj |= 4;
+					face.Index |= 4;
 				}
-				face.ci = tag;
+				face.Tag = tag;
 				int count = bh.Count;
 				_ = bh.Add(p1.x * scale);
 				_ = bi.Add(p1.y * scale);
@@ -1433,7 +1443,7 @@ namespace Brivelin.CyMath.HiddenLine
 				face.cl[0] = new LU(count);
 				face.cl[1] = new LU(count + 1);
 				face.cl[2] = new LU(count + 2);
-				bk.M(face);
+				bk.AddItem(face);
 				return true;
 			}
 			catch
