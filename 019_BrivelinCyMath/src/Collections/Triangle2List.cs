@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CyMath.Geo2D;
 
 namespace Brivelin.CyMath.Collections
 {
@@ -55,47 +54,35 @@ namespace Brivelin.CyMath.Collections
         }
 
         /// <summary>
-        /// Takes out every pair of triangles that share two corners and together make an
-        /// axis-parallel rectangle, and returns those rectangles.
+        /// Takes out every pair of valid triangles that share two corners and have a right angle
+        /// at their unshared corners, and returns the rectangles they make; the same scan as
+        /// Triangle3List.ExtractRectangles.
         /// </summary>
         public Rect2List ExtractRectangles()
         {
             Rect2List result = new Rect2List();
-            for (int i = 0; i < Count; i++)
+            List<Triangle2> used = new List<Triangle2>();
+            int c = Count;
+            for (int i = 0; i < c; i++)
             {
-                for (int j = i + 1; j < Count; j++)
+                if (!this[i].IsValid || used.Exists(u => (object)u == (object)this[i]))
+                    continue;
+                for (int j = 0; j < c; j++)
                 {
-                    Poly2 corners = this[i].CreatePolygon();
-                    int shared = 0;
-                    foreach (Vector2 p in this[j].CreatePolygon().Points)
-                    {
-                        if (corners.IsPointOfPoly(p, true))
-                            shared++;
-                        else
-                            corners.Points.Add(p);
-                    }
-                    if (shared != 2 || corners.PointCount != 4 || !IsAxisParallelRectangle(corners))
+                    if (j == i || this[i].CountSharedPoints(this[j]) != 2)
                         continue;
-                    result.Add(new Rect2(corners));
-                    RemoveAt(j);
-                    RemoveAt(i);
-                    i--;
-                    break;
+                    Rect2 rect = this[i].CreateRectWith(this[j]);
+                    if (rect != null)
+                    {
+                        result.Add(rect);
+                        used.Add(this[i]);
+                        used.Add(this[j]);
+                    }
                 }
             }
+            foreach (Triangle2 t in used)
+                Remove(t);
             return result;
-        }
-
-        private static bool IsAxisParallelRectangle(Poly2 corners)
-        {
-            BBox2 box = corners.GetBBox();
-            Poly2 boxCorners = Poly2.CreateShapeRectangular(box.min.x, box.min.y, box.max.x, box.max.y);
-            foreach (Vector2 p in boxCorners.Points)
-            {
-                if (!corners.IsPointOfPoly(p, true))
-                    return false;
-            }
-            return true;
         }
     }
 }
