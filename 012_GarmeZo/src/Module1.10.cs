@@ -1,6 +1,7 @@
 using System;
 using System.Runtime.InteropServices;
 using RoofCalc;
+using RoofMath = RoofCalc.RoofMath;
 using std;
 
 internal partial class Module1

@@ -1,9 +1,6 @@
 using System;
-using CyMath;
-using CyNcStruct;
 using System.Runtime.InteropServices;
 using System.Security;
-using CyUtil;
 
 
 using System.Drawing;

@@ -1,0 +1,10 @@
+namespace GarmeZo
+{
+  /// <summary>
+  /// Art eines Zugpunkts (GarmeZoDragPoint); the drag point keeps it in its Tag.
+  /// </summary>
+  public enum eGarmeZoDragPointType
+  {
+    Ausschnitt
+  }
+}
