@@ -12,7 +12,7 @@ namespace Brivelin.CyOpenSolid {
 	/// <para>The Adapter class is an interface between the managed code and the wrapped Solid core library.</para>
 	/// <para>All methods are static to enable a rapid, unitary and isolated use.</para>
 	/// </summary>
-	public sealed class Adapter {
+	public sealed partial class Adapter {
 
 		/// <summary>
 		/// Factor from user lengths to the core's internal unit; every length passed to the core is
