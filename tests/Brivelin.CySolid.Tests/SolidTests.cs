@@ -72,8 +72,8 @@ namespace Brivelin.CySolid.Tests
             var plane = new Plane(Vector3.unitZ, 0.5);
             Solid above = new Solid(), below = new Solid();
             box.Split(plane, above, below, 3);
-            Assert.Equal(1, above.Volume(), 6);
-            Assert.Equal(3, below.Volume(), 6);
+            Assert.Equal(2, above.Volume(), 6);
+            Assert.Equal(6, below.Volume(), 6);
             AssertBounds(above, -1, -1, 0.5, 1, 1, 1);
             Assert.Equal(0.5, plane.D);
         }
