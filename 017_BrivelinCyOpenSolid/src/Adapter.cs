@@ -312,8 +312,8 @@ namespace Brivelin.CyOpenSolid {
 				// areaSfs must hold at least polygons.Count entries; a shorter array throws
 				// IndexOutOfRangeException here, before Construct is called.
 				for (int i = 0; i < polygons.Count; i++) pAreaSfs[i] = areaSfs[i];
-				// The polygons are passed in user units; unlike SolidSweep, no scaling by facIn is
-				// done here.
+				// The polygons are scaled on a copy by facIn, as in SolidSweep.
+				polygons = polygons.Copy(); foreach (Poly3 p in polygons) p.Transform(scalIn);
 				SolidCore.Construct( (int*) solid.ToPointer(), polygons, pAreaSfs);
 				// The buffer is freed only after Construct returns; an exception thrown between
 				// Alloc and Free skips the Free.
@@ -332,6 +332,7 @@ namespace Brivelin.CyOpenSolid {
 		public static unsafe void SolidConstruct(IntPtr solid, Poly3List polygons, int areaSf) {
 			try {
 				if (solid == System.IntPtr.Zero || polygons == null) throw new ArgumentNullException();
+				polygons = polygons.Copy(); foreach (Poly3 p in polygons) p.Transform(scalIn);
 				SolidCore.Construct((int*) solid.ToPointer(), polygons, areaSf);
 			} catch (Exception e) {
 				throw e;
@@ -354,6 +355,7 @@ namespace Brivelin.CyOpenSolid {
 				// areaSfs must cover every vertex polygon; a shorter array throws
 				// IndexOutOfRangeException before ConstructEx is called.
 				for (int i = 0; i < polygons.Count; i++) pAreaSfs[i] = areaSfs[i];
+				polygons = polygons.Copy(); foreach (VertexPoly3 p in polygons) foreach (Vertex3 v in p.Points) { v.Position.Transform(scalIn); v.TextureCoordinate.Scale(facIn, facIn); }
 				SolidCore.ConstructEx( (int*) solid.ToPointer(), polygons, pAreaSfs);
 				// As in SolidConstruct, the buffer is released only when ConstructEx returns
 				// normally.
@@ -372,6 +374,7 @@ namespace Brivelin.CyOpenSolid {
 		public static unsafe void SolidConstructEx(IntPtr solid, VertexPoly3List polygons, int areaSf) {
 			try {
 				if (solid == System.IntPtr.Zero || polygons == null) throw new ArgumentNullException();
+				polygons = polygons.Copy(); foreach (VertexPoly3 p in polygons) foreach (Vertex3 v in p.Points) { v.Position.Transform(scalIn); v.TextureCoordinate.Scale(facIn, facIn); }
 				SolidCore.ConstructEx((int*) solid.ToPointer(), polygons, areaSf);
 			} catch (Exception e) {
 				throw e;

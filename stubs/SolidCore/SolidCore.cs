@@ -9,7 +9,6 @@
 // only puts the faces of both solids together. Split is an intersection with the half space.
 using System;
 using System.Collections.Generic;
-using System.Reflection;
 using System.Runtime.InteropServices;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
@@ -31,23 +30,12 @@ public static unsafe class SolidCore
 		return (int*)GCHandle.ToIntPtr( GCHandle.Alloc( body ) ).ToPointer();
 	}
 
-	/// <summary>
-	/// Construct receives user lengths from the adapter, while every other call hands kernel lengths;
-	/// the kernel shares the adapter's internal measure to bring them into kernel units.
-	/// </summary>
-	static double ConstructScale()
-	{
-		var type = Type.GetType( "Brivelin.CyOpenSolid.Adapter, Brivelin.CyOpenSolid", false );
-		var field = type?.GetField( "facIn", BindingFlags.NonPublic | BindingFlags.Static );
-		return field != null ? (double)field.GetValue( null ) : 1.0;
-	}
-
 	static V3 P( Vector3 v ) { return new V3( v.x, v.y, v.z ); }
 
-	static List<V3> Points( Poly3 poly, double scale )
+	static List<V3> Points( Poly3 poly )
 	{
 		var list = new List<V3>();
-		for ( int i = 0; i < poly.Points.Count; i++ ) list.Add( P( poly.Points[ i ] ) * scale );
+		for ( int i = 0; i < poly.Points.Count; i++ ) list.Add( P( poly.Points[ i ] ) );
 		// A closing point repeating the first one is dropped.
 		if ( list.Count > 1 && ( list[ 0 ] - list[ list.Count - 1 ] ).Length < 1e-12 ) list.RemoveAt( list.Count - 1 );
 		return list;
@@ -96,24 +84,23 @@ public static unsafe class SolidCore
 
 	public static void SweepSimple( int* solid, Poly3 basePolygon, Vector3 sweepVector, int topSf, int bottomSf, int lateralSf )
 	{
-		Get( solid ).Faces = Primitives.Sweep( new List<List<V3>> { Points( basePolygon, 1 ) }, P( sweepVector ), topSf, bottomSf, lateralSf );
+		Get( solid ).Faces = Primitives.Sweep( new List<List<V3>> { Points( basePolygon ) }, P( sweepVector ), topSf, bottomSf, lateralSf );
 	}
 
 	public static void SweepComplex( int* solid, Poly3Ex basePolygon, Vector3 sweepVector, int topSf, int bottomSf, int lateralSf )
 	{
 		var loops = new List<List<V3>>();
-		for ( int i = 0; i < basePolygon.Contours.Count; i++ ) loops.Add( Points( basePolygon.Contours[ i ], 1 ) );
+		for ( int i = 0; i < basePolygon.Contours.Count; i++ ) loops.Add( Points( basePolygon.Contours[ i ] ) );
 		Get( solid ).Faces = Primitives.Sweep( loops, P( sweepVector ), topSf, bottomSf, lateralSf );
 	}
 
 	public static void Construct( int* solid, Poly3List polygons, int* areaSfs )
 	{
 		var body = Get( solid );
-		double scale = ConstructScale();
 		body.Faces.Clear();
 		for ( int i = 0; i < polygons.Count; i++ )
 		{
-			var pts = Points( polygons[ i ], scale );
+			var pts = Points( polygons[ i ] );
 			if ( pts.Count >= 3 ) body.Faces.Add( KFace.Flat( areaSfs[ i ], new List<List<V3>> { pts } ) );
 		}
 	}
@@ -128,13 +115,12 @@ public static unsafe class SolidCore
 	public static void ConstructEx( int* solid, VertexPoly3List polygons, int* areaSfs )
 	{
 		var body = Get( solid );
-		double scale = ConstructScale();
 		body.Faces.Clear();
 		for ( int i = 0; i < polygons.Count; i++ )
 		{
 			var loop = new List<KVertex>();
 			foreach ( Vertex3 v in polygons[ i ].Points )
-				loop.Add( new KVertex( P( v.Position ) * scale, v.TextureCoordinate.x, v.TextureCoordinate.y, P( v.Normal ) ) );
+				loop.Add( new KVertex( P( v.Position ), v.TextureCoordinate.x, v.TextureCoordinate.y, P( v.Normal ) ) );
 			if ( loop.Count > 1 && ( loop[ 0 ].P - loop[ loop.Count - 1 ].P ).Length < 1e-12 ) loop.RemoveAt( loop.Count - 1 );
 			if ( loop.Count < 3 ) continue;
 			var face = new KFace( areaSfs[ i ] );
