@@ -13,7 +13,10 @@ namespace Brivelin.CyMath {
 		public enum AxisType {
 			XAxis,
 			YAxis,
-			ZAxis
+			ZAxis,
+			X = XAxis,
+			Y = YAxis,
+			Z = ZAxis
 		};
 
 		/// <summary>
@@ -59,7 +62,8 @@ namespace Brivelin.CyMath {
 		public enum WindingRule {
 			Clockwise = -1,
 			None = 0,
-			CounterClockwise = 1
+			CounterClockwise = 1,
+			Positive = CounterClockwise
 		}
 
 		/// <summary>
