@@ -346,8 +346,8 @@ namespace Infragistics.Win.UltraWinToolbars
 
         private Control BuildGroup(RibbonGroup group)
         {
-            var box = new GroupBox { Text = group.Caption, AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, Height = 100 };
-            var strip = new FlowLayoutPanel { Dock = DockStyle.Fill, AutoSize = true, WrapContents = false, FlowDirection = FlowDirection.LeftToRight };
+            var box = new GroupBox { Text = group.Caption, AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, MaximumSize = new Size(0, 94) };
+            var strip = new FlowLayoutPanel { Location = box.DisplayRectangle.Location, AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, WrapContents = false, FlowDirection = FlowDirection.LeftToRight };
             foreach (var t in group.Tools)
             {
                 var shared = SharedOf(t);
