@@ -13,7 +13,7 @@ using Brivelin.MeltaBex.Geometry;
 using Brivelin.MeltaBex.Public;
 using Brivelin.MeltaBex.SceneGraph;
 
-namespace Brivelin.MeltaBex.A {
+namespace A {
 
 	/// <summary>
 	/// Implements a basic ISceneNode.

@@ -1,6 +1,5 @@
 using System;
 using System.Collections;
-using A = NineRays.Obfuscator.Evaluation;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex.Public;
 

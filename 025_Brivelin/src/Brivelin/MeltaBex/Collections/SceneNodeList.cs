@@ -3,7 +3,6 @@ using System.Collections;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex.Public;
 using NineRays.Obfuscator;
-using NineRays.Serializer;
 using NineRays.Translator;
 
 namespace Brivelin.MeltaBex.Collections

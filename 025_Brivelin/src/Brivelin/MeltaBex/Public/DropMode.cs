@@ -18,5 +18,9 @@ namespace Brivelin.MeltaBex.Public
 		/// </summary>
 		Floor,
 		Ceiling,
+		/// <summary>
+		/// Drops everywhere (the .cyg flag CYG_GEO_DROP_ALL).
+		/// </summary>
+		All,
 	}
 }

@@ -1,0 +1,3 @@
+namespace Brivelin.Preview {
+	public delegate void MeasurementAddedEventFunc( object sender, IMeasurementAddedEventArgs e );
+}

@@ -1,0 +1,3 @@
+namespace Brivelin.Preview {
+	public delegate void PickedEventFunc( object sender, IObjectPickedEventArgs e );
+}

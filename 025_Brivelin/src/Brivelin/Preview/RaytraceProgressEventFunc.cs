@@ -1,0 +1,3 @@
+namespace Brivelin.Preview {
+	public delegate void RaytraceProgressEventFunc( object sender, IRaytraceProgressEventArgs e );
+}

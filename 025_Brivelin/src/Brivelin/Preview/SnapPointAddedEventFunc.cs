@@ -1,0 +1,3 @@
+namespace Brivelin.Preview {
+	public delegate void SnapPointAddedEventFunc( object sender, ISnapPointAddedEventArgs e );
+}

@@ -1,0 +1,111 @@
+using System;
+using System.IO;
+using Brivelin.CyMath;
+using Brivelin.MeltaBex;
+using Brivelin.MeltaBex.Collections;
+using Brivelin.MeltaBex.Files;
+using Brivelin.MeltaBex.Public;
+using Brivelin.MeltaBex.Renderer;
+using Xunit;
+
+namespace Brivelin.MeltaBex.Tests
+{
+    public class SceneTests
+    {
+        static SceneTests()
+        {
+            SceneManager.StartupInitialize();
+        }
+
+        // The box factory's name comes from the hidden-string table (stand-in: the id as text).
+        static IGeometryNode NewBox()
+        {
+            return (IGeometryNode)SceneManager.CreateSceneNode("#241340");
+        }
+
+        static double Area(IDisplayList list)
+        {
+            double area = 0;
+            Vector3 a = new Vector3(), b = new Vector3(), c = new Vector3();
+            for (int f = 0; f < list.FaceCount; f++)
+            {
+                int i0 = 0, i1 = 0, i2 = 0;
+                list.GetFace(f, ref i0, ref i1, ref i2);
+                list.GetVertex(i0, a); list.GetVertex(i1, b); list.GetVertex(i2, c);
+                area += Math.Abs((b.x - a.x) * (c.y - a.y) - (c.x - a.x) * (b.y - a.y)) / 2;
+            }
+            return area;
+        }
+
+        [Fact]
+        public void SceneWrittenToCygLoadsBackWithItsNodesAndMaterial()
+        {
+            IGroupNode group = SceneManager.CreateGroupNode();
+            IGeometryNode box = NewBox();
+            IMaterial red = SceneManager.CreateBaseMaterial();
+            red.BaseColor = new Color4(1.0, 0.0, 0.0);
+            box.Material = red;
+            group.AddChild(box);
+            string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".cyg");
+            try
+            {
+                Assert.True(new CYGObjectWriter().Write(group, path));
+                ISceneNode loaded = new CygSceneNodeLoader().Load(path);
+
+                Assert.NotNull(loaded);
+                IGeometryNode geo = loaded as IGeometryNode ?? (IGeometryNode)loaded.GetChild(0);
+                Assert.Equal(box.DisplayList.FaceCount, geo.DisplayList.FaceCount);
+                Assert.Equal(0, geo.Material.BaseColor.CompareTo(red.BaseColor, 1.0 / 256.0));
+            }
+            finally
+            {
+                File.Delete(path);
+            }
+        }
+
+        [Fact]
+        public void CorruptCygFileTakesTheLoadersErrorPath()
+        {
+            string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".cyg");
+            File.WriteAllBytes(path, new byte[] { 1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12 });
+            try
+            {
+                ISceneNode loaded = null;
+                Exception error = Record.Exception(() => loaded = new CygSceneNodeLoader().Load(path));
+                Assert.True(error != null || loaded == null);
+            }
+            finally
+            {
+                File.Delete(path);
+            }
+        }
+
+        [Fact]
+        public void RayAgainstBoxHitsItsNearestFace()
+        {
+            IGeometryNode box = NewBox();
+            DisplayListList lists = new DisplayListList();
+            lists.Add(box.DisplayList);
+            TriRayAccelerator acc = new TriRayAccelerator();
+            acc.Compile(lists, 1);
+
+            TriRayAccelerator.IntersectionResult hit = new TriRayAccelerator.IntersectionResult();
+            Assert.True(acc.Intersection(new Ray(0.1, 0.2, 5, 0, 0, -1), ref hit, 0));
+            Assert.Equal(0.5, hit.pos_z, 4);
+            Assert.False(acc.Intersection(new Ray(3, 3, 5, 0, 0, -1), ref hit, 0));
+        }
+
+        [Fact]
+        public void LShapedPolygonTessellatesIntoTrianglesCoveringItsArea()
+        {
+            IGeometryNode node = SceneManager.CreateGeometryNode();
+            double[,] l = { { 0, 0 }, { 2, 0 }, { 2, 1 }, { 1, 1 }, { 1, 2 }, { 0, 2 } };
+            for (int i = 0; i < 6; i++)
+                node.AddVertex(l[i, 0], l[i, 1], 0, 0, 0, 1, 0, 0);
+            node.AddFace();
+
+            Assert.Equal(4, node.DisplayList.FaceCount);
+            Assert.Equal(3.0, Area(node.DisplayList), 6);
+        }
+    }
+}
