@@ -85,6 +85,15 @@ namespace Brivelin.CyMath
         }
 
         /// <summary>
+        /// The 16 values in the order of AsArray.
+        /// </summary>
+        public double this[int index]
+        {
+            get { return m[index / 4, index % 4]; }
+            set { m[index / 4, index % 4] = value; }
+        }
+
+        /// <summary>
         /// The image of the origin.
         /// </summary>
         public Vector3 Origin

@@ -69,6 +69,13 @@ namespace Brivelin.CyMath {
 		}
 
 		/// <summary>
+		/// Angle constants: 2 pi, pi / 2 and 3 pi / 2.
+		/// </summary>
+		public const double TWOPI = Math.PI * 2.0;
+		public const double HALFPI = Math.PI / 2.0;
+		public const double T3HALFPI = Math.PI * 1.5;
+
+		/// <summary>
 		/// Angle conversion from degree to RAD
 		/// </summary>
 		public static double RadiansPerDegree = Math.PI / 180.0;

@@ -10,7 +10,7 @@ namespace Brivelin.CyMath
     /// the shared instances below must not be changed in place.
     /// </summary>
     [Serializable]
-    public class Vector2 : ICloneable, IComparable, ISerializable
+    public class Vector2 : ICloneable, IComparable, IComparer, ISerializable
     {
         #region Member Variables
 
@@ -131,6 +131,16 @@ namespace Brivelin.CyMath
             if (y < val.y) return -1;
             if (y > val.y) return 1;
             return 0;
+        }
+
+        /// <summary>
+        /// Vectors within 1e-05 on both axes compare as equal, otherwise as CompareTo (as Vector3 does).
+        /// </summary>
+        public int Compare(object a, object b)
+        {
+            if (((Vector2)a).NearEqual((Vector2)b))
+                return 0;
+            return ((Vector2)a).CompareTo(b);
         }
 
         public virtual void GetObjectData(SerializationInfo info, StreamingContext context)

@@ -8,7 +8,7 @@ using System.Runtime.Serialization;
 namespace Brivelin.CyMath
 {
     [Serializable]
-    public class Vector3 : IGeo3D, ITransformable, ICloneable, IComparable, IComparer, ISerializable, ICyConfigValueProvider
+    public class Vector3 : IGeo3D, ITransformable, ICloneable, IComparable, IComparer, System.Collections.Generic.IComparer<Vector3>, ISerializable, ICyConfigValueProvider
     {
         #region Member Variables
 
@@ -157,6 +157,11 @@ namespace Brivelin.CyMath
             {
                 return ((Vector3)a).CompareTo(b);
             }
+        }
+
+        int System.Collections.Generic.IComparer<Vector3>.Compare(Vector3 a, Vector3 b)
+        {
+            return Compare(a, b);
         }
 
         #endregion

@@ -88,6 +88,21 @@ namespace Brivelin.CyMath.Geo3D
             set { tag = value; }
         }
 
+        public Poly3 this[int index]
+        {
+            get { return contours[index]; }
+        }
+
+        /// <summary>
+        /// A contour after the outer one (index 0) is a hole when it winds against the outer contour.
+        /// </summary>
+        public bool ContourIsHole(int index)
+        {
+            if (index <= 0 || index >= contours.Count)
+                return false;
+            return Vector3.DotProduct(contours[index].GetPolygonPlane().Normal, contours[0].GetPolygonPlane().Normal) < 0.0;
+        }
+
         public void AddContour(Poly3 poly)
         {
             poly.Closed = true;

@@ -1208,7 +1208,7 @@ namespace A
 						if( ignoreNodes == null || ignoreNodes.IndexOf( ol.ParentNode ) < 0 )
 						{
 							IntersectionResult iresult = measureLine.Intersection( ol.Line );
-							if( iresult != null )
+							if( iresult.IsIntersecting )
 							{
 								if( iresult.IsIntersecting )
 								{
@@ -1367,7 +1367,7 @@ namespace A
 					{
 						// test if ray intersects any of the face lines
 						IntersectionResult iresult = measureLine.Intersection( result.LineHit );
-						if( iresult != null )
+						if( iresult.IsIntersecting )
 						{
 							if( iresult.IsIntersecting )
 							{

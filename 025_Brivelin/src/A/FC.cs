@@ -338,7 +338,7 @@ namespace A
         private void GetBackgroundColor(Ray ray, double screenX, double screenY, bool screenSpace, Color4 color)
         {
             BackgroundMode mode = BackgroundMode;
-            if(mode == BackgroundMode.SolidColor)
+            if(mode == BackgroundMode.SingleColor)
             {
                 color.CopyValuesFrom(BackgroundColor);
                 return;

@@ -14,7 +14,7 @@ namespace A
   /// <remarks>
   /// Polygon face drawn with its outline edges.
   /// </remarks>
-  class HO : MO, IVisuFace
+  class HO : EasyPreview2.EasyGeometry, IVisuFace
   {
     /// <summary>
     /// Visualization polygon.
@@ -44,17 +44,17 @@ namespace A
     /// <param name="materials">Material list.</param>
     /// <param name="nodes">Node list.</param>
     /// <param name="index">Index of actual node.</param>
-    public override void L(Brivelin.MeltaBex.Collections.IMaterialList materials, IGeometryNode[] nodes, int index)
+    public override void FillNode(Brivelin.MeltaBex.Collections.IMaterialList materials, IGeometryNode[] nodes, int index)
     {
-      base.L(materials, nodes, index);
+      base.FillNode(materials, nodes, index);
 
-      // The stored polygon is left untouched; only a clone is transformed when qu is set, so
+      // The stored polygon is left untouched; only a clone is transformed when mTransformation is set, so
       // repeated calls do not compound the transform.
       Poly3Ex l = ra;
-      if(qu != null)
+      if(mTransformation != null)
       {
         l = ra.Clone() as Poly3Ex;
-        l.Transform(qu);
+        l.Transform(mTransformation);
       }
       // Edges are built from the same transformed polygon so the outline lines up with the filled
       // face.
@@ -88,11 +88,11 @@ namespace A
     {
       get 
       {
-        return qv;
+        return mName;
       }
       set 
       {
-        qv = value;
+        mName = value;
       }
     }
 
@@ -103,11 +103,11 @@ namespace A
     {
       get 
       {
-        return qs;
+        return mMaterial;
       }
       set 
       {
-        qs = value as PO;
+        mMaterial = value as EasyPreview2.EasyMaterial;
       }
     }
 

@@ -9,6 +9,7 @@ using Brivelin.CyMath;
 
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
+using ResourceHelper = Brivelin.MeltaBex.ResourceHelper;
 
 namespace A
 {

@@ -8,6 +8,7 @@ using Brivelin.PrilaZo.IO;
 
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
+using ResourceHelper = Brivelin.MeltaBex.ResourceHelper;
 
 namespace A
 {

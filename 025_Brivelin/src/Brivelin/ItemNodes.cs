@@ -1,6 +1,9 @@
 using Brivelin.MeltaBex.Public;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath;
+using SceneNode = A.NY;
+using GeometryNode = Brivelin.MeltaBex.SceneGraph.ExplicitGeometry;
+using SceneNodeFactory = A.SceneNodeFactory;
 
 namespace Brivelin
 {

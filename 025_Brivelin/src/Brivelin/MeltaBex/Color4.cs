@@ -96,6 +96,30 @@ namespace Brivelin.MeltaBex
 		}
 
 		/// <summary>
+		/// Clamps the colour into 0..1 (the same as Clip).
+		/// </summary>
+		public void Normalize()
+		{
+			Clip();
+		}
+
+		/// <summary>
+		/// Each of the four components times s.
+		/// </summary>
+		public static Color4 operator *(Color4 c, double s)
+		{
+			return new Color4(c.r * s, c.g * s, c.b * s, c.a * s);
+		}
+
+		/// <summary>
+		/// The component-wise sum; it may exceed 1.
+		/// </summary>
+		public static Color4 operator +(Color4 x, Color4 y)
+		{
+			return new Color4(x.r + y.r, x.g + y.g, x.b + y.b, x.a + y.a);
+		}
+
+		/// <summary>
 		/// 0 when r, g, b and a each differ by no more than epsilon; else the sign of the first
 		/// component (in r, g, b, a order) that differs more.
 		/// </summary>

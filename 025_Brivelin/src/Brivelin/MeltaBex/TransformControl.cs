@@ -261,7 +261,7 @@ namespace Brivelin.MeltaBex
 		{
 			// Every renderer in SceneManager.Renderers is told, whether or not it shows the
 			// target, and null is passed instead of the changed node.
-			foreach (ISceneRenderer current in SceneManager.Renderers)
+			foreach (IRenderer current in SceneManager.Renderers)
 			{
 				current.ObjectTransformed(null);
 			}

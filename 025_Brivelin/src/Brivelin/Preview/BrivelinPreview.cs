@@ -21,6 +21,7 @@ namespace Brivelin.Preview {
 	using Brivelin.PrilaZo.IO;
 
 	using Brivelin.MeltaBex.Files;
+	using ResourceHelper = Brivelin.MeltaBex.ResourceHelper;
 
 	/// <summary>
 	/// ActiveX-style control exported to COM: events go out through IBrivelinPreviewEvents, and the
@@ -2000,15 +2001,15 @@ namespace Brivelin.Preview {
 
 		public string ObjectBasePath {
 			get {
-				if ( IOManager.IORegistry[CyFileType.CYFILE_CYG].DefaultPaths.Count > 0 )
-					return IOManager.IORegistry[CyFileType.CYFILE_CYG].DefaultPaths[0].Path;
+				if ( IOManager.IORegistry[CyFileType.Object].DefaultPaths.Count > 0 )
+					return IOManager.IORegistry[CyFileType.Object].DefaultPaths[0].Path;
 				return "";
 			}
 			set {
-				if ( IOManager.IORegistry[CyFileType.CYFILE_CYG].DefaultPaths.Count > 0 )
-					IOManager.IORegistry[CyFileType.CYFILE_CYG].DefaultPaths[0].Path = value;
+				if ( IOManager.IORegistry[CyFileType.Object].DefaultPaths.Count > 0 )
+					IOManager.IORegistry[CyFileType.Object].DefaultPaths[0].Path = value;
 				else
-					IOManager.IORegistry[CyFileType.CYFILE_CYG].DefaultPaths.Add( new PathListItem( value ) );
+					IOManager.IORegistry[CyFileType.Object].DefaultPaths.Add( new PathListItem( value ) );
 			}
 		}
 
@@ -2086,13 +2087,13 @@ namespace Brivelin.Preview {
 			if ( UIBlocked )
 				return false;
 			if ( forOpen ) {
-				string filter = IOManager.IORegistry[CyFileType.CYFILE_CYG].Loaders.ComposeOpenFilter();
+				string filter = IOManager.IORegistry[CyFileType.Object].Loaders.ComposeOpenFilter();
 				openFile.Filter = filter;
 				if ( openFile.ShowDialog() != DialogResult.OK )
 					return false;
 				fileName = openFile.FileName;
 			} else {
-				string filter = IOManager.IORegistry[CyFileType.CYFILE_CYG].Writers.ComposeSaveFilter( true );
+				string filter = IOManager.IORegistry[CyFileType.Object].Writers.ComposeSaveFilter( true );
 				saveFile.Filter = filter;
 				if ( saveFile.ShowDialog() != DialogResult.OK )
 					return false;
@@ -2282,8 +2283,8 @@ namespace Brivelin.Preview {
 			try {
 				pipe = new ManagedPipe(
 					Brivelin.MeltaBex.Structures.Constants.PipeAppName,
-					Brivelin.PrilaZo.IO.ManagedPipe.ManagedPipeType.Out,
-					Brivelin.PrilaZo.IO.ManagedPipe.BlockingMode.Block,
+					Brivelin.PrilaZo.IO.ManagedPipe.ManagedPipeType.Client,
+					Brivelin.PrilaZo.IO.ManagedPipe.BlockingMode.Wait,
 					(uint)4 * 1024 );
 				// Failing to open the pipe is reported as the desktop application not being
 				// reachable.
@@ -2812,7 +2813,7 @@ namespace Brivelin.Preview {
 				return;
 			foreach ( ISceneNode node in scene.Objects ) {
 				if ( !node.IsInternal ) {
-					int i = node.SnapPoints.Add(
+					node.SnapPoints.Add(
 						position.Transformed( node.WorldTransform.InverseMatrix ) );
 
 					scene.UpdateSnapPoints();

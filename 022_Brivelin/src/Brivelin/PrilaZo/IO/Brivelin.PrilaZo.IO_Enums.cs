@@ -22,6 +22,10 @@ namespace Brivelin.PrilaZo.IO
     CyDaf,
     XML,
     CyExtern,
+    Texture,
+    USER_DATA,
+    CYFILE_CAM,
+    CYFILE_CYRR,
     Unknown = 0x62,
     Custom
   }
@@ -35,6 +39,7 @@ namespace Brivelin.PrilaZo.IO
     , Always
     , OnlyIfNotFound
     , OnlyIfNotLocal
+    , Verify
   }
 
   [Flags]
@@ -51,6 +56,9 @@ namespace Brivelin.PrilaZo.IO
   {
     Backgrounds
     , NormalMaps
+    , Textures
+    , Materials
+    , Unknown
     , Custom = 99
   }
 

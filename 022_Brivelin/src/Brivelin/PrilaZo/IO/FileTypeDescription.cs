@@ -21,6 +21,16 @@ namespace Brivelin.PrilaZo.IO
 				_extensions[i] = Normalize(extensions[i]);
 		}
 
+		/// <summary>
+		/// A description with room for extensionCount extensions, which the caller sets through
+		/// Extensions.
+		/// </summary>
+		public FileTypeDescription(string description, int extensionCount)
+		{
+			_description = description;
+			_extensions = new string[extensionCount];
+		}
+
 		public string Description
 		{
 			get { return _description; }

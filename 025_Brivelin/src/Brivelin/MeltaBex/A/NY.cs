@@ -67,7 +67,7 @@ namespace A {
 		private FileChunkList nonVisualChunks = null;
 
 		// transform control
-		private ITransformControl transformControl = new UC();
+		private ITransformControl transformControl = new Brivelin.MeltaBex.TransformControl();
 
 		// default height: used for moving an object
 		private double defaultZ = 0.0; // default Z for mouse action
@@ -1315,7 +1315,7 @@ namespace A {
 
 				Ray r2 = new Ray(r);
 				ISceneNode n3 = null;
-				Brivelin.CyMath.Vector3 p3 = new CyMath.Vector3();
+				Brivelin.CyMath.Vector3 p3 = new Brivelin.CyMath.Vector3();
 				int face2 = -1;
 
 				// Each child gets a copy of the ray, so a miss cannot shorten r. A hit is taken

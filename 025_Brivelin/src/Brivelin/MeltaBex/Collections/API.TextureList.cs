@@ -13,7 +13,7 @@ namespace Brivelin.MeltaBex.Collections
 	/// so read-only views can share it.
 	/// </summary>
 	[Serializable]
-	public class TextureList : ITextureList
+	public class TextureList : ITextureList, System.Collections.IList
 	{
 		#region Fields 
 
@@ -917,7 +917,7 @@ namespace Brivelin.MeltaBex.Collections
 		#region class Enumerator
 
 		[Serializable]
-		private sealed class Enumerator : ITextureEnumerator
+		private sealed class Enumerator : ITextureEnumerator, System.Collections.IEnumerator
 		{
 			#region Fields 
 

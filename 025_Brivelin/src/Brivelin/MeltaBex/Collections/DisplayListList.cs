@@ -5,6 +5,7 @@ namespace Brivelin.MeltaBex.Collections
 
   using Brivelin.MeltaBex.Public;
   using Brivelin.PrilaZo;
+  using A;
 
   /// <include file='Documentation/Collections/DisplayListList.doc.xml' path='/DisplayListList/Class[@name="DisplayListList"]/*' />
   [Serializable]

@@ -10,7 +10,7 @@ namespace Brivelin.MeltaBex.Collections
 	/// List of IMaterialFactory
 	/// </summary>
 	[Serializable]
-	public class MaterialFactoryList: IMaterialFactoryList
+	public class MaterialFactoryList: IMaterialFactoryList, IList
 	{
 		#region Fields
 
@@ -467,7 +467,7 @@ namespace Brivelin.MeltaBex.Collections
 		}
 		IEnumerator IEnumerable.GetEnumerator() 
 		{
-			return GetEnumerator();
+			return (IEnumerator)GetEnumerator();
 		}
 
 		/// <summary>

@@ -11,7 +11,7 @@ namespace Brivelin.MeltaBex.Collections
 	/// increased as required.
 	/// </summary>
 	[Serializable]
-	public class MaterialList : IMaterialList
+	public class MaterialList : IMaterialList, IList
     {
         #region Fields
 

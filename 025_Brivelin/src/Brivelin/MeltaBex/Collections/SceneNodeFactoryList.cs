@@ -11,7 +11,7 @@ namespace Brivelin.MeltaBex.Collections
 	/// </summary>
 	[Serializable]
 	public class SceneNodeFactoryList :
-		ISceneNodeFactoryList
+		ISceneNodeFactoryList, IList
 	{
 		[NineRays.Obfuscator.NotObfuscate]
 		private readonly Data _data;
@@ -439,7 +439,7 @@ namespace Brivelin.MeltaBex.Collections
 
 		IEnumerator IEnumerable.GetEnumerator()
 		{
-			return GetEnumerator();
+			return (IEnumerator)GetEnumerator();
 		}
 
 		/// <summary>
@@ -959,7 +959,7 @@ namespace Brivelin.MeltaBex.Collections
 		/// </summary>
 		[Serializable]
 		private sealed class Enumerator :
-			ISceneNodeFactoryEnumerator
+			ISceneNodeFactoryEnumerator, IEnumerator
 		{
 			private readonly Data _data;
 			private int _count;

@@ -12,7 +12,7 @@ namespace Brivelin.MeltaBex.Collections
     /// </summary>
     /// <see cref="ISceneNodeList"/>
     [Serializable]
-    public class SceneNodeList : ISceneNodeList
+    public class SceneNodeList : ISceneNodeList, IList
         {
         #region Data
 

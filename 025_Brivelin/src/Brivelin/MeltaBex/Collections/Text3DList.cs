@@ -10,7 +10,7 @@ namespace Brivelin.MeltaBex.Collections
   /// IList of Text3D.
   /// </summary>
   [Serializable()]
-  public class Text3DList : IText3DList, ICloneable
+  public class Text3DList : IText3DList, IList, ICloneable
   {
     /// <summary>
     /// Data storage.
@@ -144,7 +144,7 @@ namespace Brivelin.MeltaBex.Collections
     /// Enumerator of list.
     /// </summary>
     [Serializable()]
-    private sealed class Enumerator : IText3DEnumerator
+    private sealed class Enumerator : IText3DEnumerator, IEnumerator
     {
       /// <summary>
       /// List data.
@@ -795,7 +795,7 @@ namespace Brivelin.MeltaBex.Collections
     /// <returns>Enumerator.</returns>
     IEnumerator IEnumerable.GetEnumerator() 
     {
-      return GetEnumerator();
+      return (IEnumerator)GetEnumerator();
     }
 
     /// <summary>

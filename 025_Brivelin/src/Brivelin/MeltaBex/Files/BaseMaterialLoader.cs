@@ -80,7 +80,7 @@ namespace Brivelin.MeltaBex.Files
         /// <returns></returns>
         public PreviewInfo CreatePreviewInfo(string file)
         {
-            return BrivelinFile.CreatePreviewInfo(file, CyFileType.CyFileTypeMaterial);
+            return BrivelinFile.CreatePreviewInfo(file, CyFileType.Material);
         }
         // Load() methods of interface IMaterialLoader:
         //

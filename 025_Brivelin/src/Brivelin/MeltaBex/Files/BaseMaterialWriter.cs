@@ -20,7 +20,7 @@ namespace Brivelin.MeltaBex.Files
         /// </summary>
         private string _MaterialName = "";
         //
-        private FileEmbeddingType _IncludeTextures = FileEmbeddingType.SourceLocaleEmbedding;
+        private FileEmbeddingType _IncludeTextures = FileEmbeddingType.OnlyIfNotLocal;
         //
         int _PreviewWidth = 64;
         //
@@ -283,7 +283,7 @@ namespace Brivelin.MeltaBex.Files
                     DictionaryEntryList dics = Dictionary.GetEntries(mat.NameGUID);
 
                     // One list per locale; each one's culture id is read from its first entry.
-                    List<DictionaryEntryList> locDictionaries = Dictionary.SplitListByLocale(dics);
+                    DictionaryEntryList[] locDictionaries = Dictionary.SplitListByLocale(dics);
                     //
                     //
                     foreach (DictionaryEntryList locDict in locDictionaries)

@@ -9,7 +9,6 @@ using Brivelin.MeltaBex.Public;
 using Brivelin.PrilaZo.IO;
 using Brivelin.PrilaZo.Globalization;
 using Brivelin.PrilaZo.Threading;
-using Brivelin.Plugin;
 
 namespace Brivelin.MeltaBex.Files
 {
@@ -63,7 +62,7 @@ namespace Brivelin.MeltaBex.Files
 			options.AddDefaultPreviewProperties(true, previewWidth, previewHeight);
 			// The default here is Embedded, yet Run always writes texture chunks as External and
 			// never reads this property.
-			options.AddDefaultIncludeTexturesProperty(FileEmbeddingType.Embedded);
+			options.AddDefaultIncludeTexturesProperty(FileEmbeddingType.Always);
 		}
 
 		#region Properties
@@ -96,7 +95,7 @@ namespace Brivelin.MeltaBex.Files
 
 		string IWriter.Name
 		{
-			get { return ApplicationBase.ApplicationName; }
+			get { return System.Windows.Forms.Application.ProductName; }
 		}
 
 		FileTypeDescriptionList IWriter.SupportedFileTypes
@@ -308,14 +307,14 @@ namespace Brivelin.MeltaBex.Files
 					fc.Header.VersionLow = 0;
 					// The counter chunk must come first, and its counts must match the number of
 					// node, light, material and texture chunks added after it.
-					fc.Chunks.Add(CygFile.CreateRootnodeAndCounterChunk(snl, nonVisualList.Count, lightList.Count, materials.Count, textures.Count, tmpRootNodeName, this.rootObjectNameGUID));
+					fc.Chunks.Add(CygFile.CreateGeoHeadChunk(snl, nonVisualList.Count, lightList.Count, materials.Count, textures.Count, tmpRootNodeName, this.rootObjectNameGUID));
 
 					// Write all node chunks
 					Data.CurrentMaximum = nonVisualList.Count;
 					for (int i = 0; i < nonVisualList.Count; i++)
 					{
 						FireStatusTick(ThreadBaseState.Running);
-						fc.Chunks.Add(CygFile.CreateNonVisualChunk(nonVisualList[i]));
+						fc.Chunks.Add(CygFile.CreateGeoDataChunk(nonVisualList[i]));
 						Data.Step();
 					}
 
@@ -349,7 +348,7 @@ namespace Brivelin.MeltaBex.Files
 					for (int i = 0; i < textures.Count; i++)
 					{
 						FireStatusTick(ThreadBaseState.Running);
-						fc.Chunks.Add(CygFile.CreateTextureChunk(textures[i], FileEmbeddingType.External));
+						fc.Chunks.Add(CygFile.CreateTextureChunk(textures[i], FileEmbeddingType.Never));
 						Data.Step();
 					}
 
@@ -361,20 +360,20 @@ namespace Brivelin.MeltaBex.Files
 						fc.Chunks.Add(chnk);
 					}
 
-					FileChunk ra = CygFile.CreateRenderAttributesChunk(nonVisualList, lightList);
+					FileChunk ra = CygFile.CreateSnapPointChunk(nonVisualList, lightList);
 					if (null != ra)
 						fc.Chunks.Add(ra);
 
 					// The option values are unboxed directly. If an entry is missing or has
 					// another type, an exception is thrown and the whole write fails through the
 					// outer catch.
-					if ((bool)options[IncludePreviewProperty.Name])
+					if ((bool)options[options.Properties[0].Name])
 					{
 						try
 						{
 							// Any failure while creating the preview is swallowed, so the file is
 							// still written without a preview chunk.
-							Bitmap tmp = SceneManager.CreatePreviewForObject(snl, (int)options[PreviewWidthProperty.Name], (int)options[PreviewHeightProperty.Name]);
+							Bitmap tmp = SceneManager.CreatePreviewForObject(snl, (int)options[options.Properties[1].Name], (int)options[options.Properties[2].Name]);
 							FileChunk c = BrivelinFile.CreatePreviewChunk(tmp, tmpRootNodeName);
 							fc.Chunks.Add(c);
 							tmp.Dispose();

@@ -1823,7 +1823,7 @@ namespace Brivelin.MeltaBex.Files
 
 			// Initially do not embed the texture data...
 			bool bStream = false;
-            if (includeTextures == FileEmbeddingType.Embed)
+            if (includeTextures == FileEmbeddingType.Always)
                 bStream = true;
 
 
@@ -1857,8 +1857,8 @@ namespace Brivelin.MeltaBex.Files
 							if (bExists == false)
 								return null;
 							break;
-						case FileEmbeddingType.Auto:
-						case FileEmbeddingType.Auto_Relative:
+						case FileEmbeddingType.OnlyIfNotFound:
+						case FileEmbeddingType.OnlyIfNotLocal:
 							if (bExists == false)
 								bStream = true;
 							break;
@@ -2125,7 +2125,7 @@ namespace Brivelin.MeltaBex.Files
 
                 // Initialize and serialize the data inside...
                 MemoryStream ms = new MemoryStream();
-                CyUtil.Serialization.Util.DefaultFormatter.Serialize(ms, info);
+                Brivelin.PrilaZo.Serialization.Util.DefaultFormatter.Serialize(ms, info);
 
                 // Write it out...
                 bw.Write((int) ms.Length);
@@ -2159,7 +2159,7 @@ namespace Brivelin.MeltaBex.Files
 
 
                 // Deserialize it...
-                CygFileInfo stuff = (CygFileInfo) CyUtil.Serialization.Util.DefaultFormatter.Deserialize(info);
+                CygFileInfo stuff = (CygFileInfo) Brivelin.PrilaZo.Serialization.Util.DefaultFormatter.Deserialize(info);
                 info.Close();
 
 

@@ -64,7 +64,7 @@ namespace Brivelin.MeltaBex.Files
 
 		public PreviewInfo CreatePreviewInfo(string file)
 		{
-			return BrivelinFile.CreatePreviewInfo(file, CyFileType.CygAllInOne);
+			return BrivelinFile.CreatePreviewInfo(file, CyFileType.Object);
 		}
 
 	#endregion ILoaderPreviewProvider Members
@@ -261,7 +261,7 @@ namespace Brivelin.MeltaBex.Files
                             // arrays and resets the counts to zero, so each count then serves as
                             // the next free slot; a data chunk earlier in the file hits a null
                             // array and the whole load returns null.
-                            CO.Geometries[CO.GeometryDroleCount].SceneNode = CygFile.Load_CYGCHUNK(chunk,
+                            CO.Geometries[CO.GeometryDroleCount].SceneNode = CygFile.DecodeGeoDataChunk(chunk,
                                     out CO.Geometries[CO.GeometryDroleCount].GeometryDrole,
                                     out CO.Geometries[CO.GeometryDroleCount].Parent,
                                     out CO.Geometries[CO.GeometryDroleCount].Namespace,
@@ -298,7 +298,7 @@ namespace Brivelin.MeltaBex.Files
                             // The slot count passed is the number of geometries plus lights
                             // decoded so far, so this chunk has to follow all geometry and light
                             // chunks to cover every node.
-                            CO.SnapPoints = CygFile.DecodeSnapPointsChunk(chunk, (int)(CO.GeometryDroleCount + CO.LightCount), out CO.SnapPointsGUIDs);
+                            CO.SnapPoints = CygFile.DecodeSnapPointChunk(chunk, (int)(CO.GeometryDroleCount + CO.LightCount), out CO.SnapPointsGUIDs);
                         }
                         else if (chunk.ChunkID == BrivelinChunkIDs.CYG_CHUNK_ID_STRINGS)
                         {
@@ -515,7 +515,7 @@ namespace Brivelin.MeltaBex.Files
 							{
 								foreach (Vector3 sp in CO.SnapPoints[j])
 								{
-									int k = n.SnapPoints.Add(sp);
+									n.SnapPoints.Add(sp);
 								}
 							}
 						}

@@ -33,7 +33,7 @@ namespace Brivelin.MeltaBex.Public
       line = new Line3();
       endless = false;
       color = new Color4(0.0, 1.0, 0.0);
-      selColor = new Color4(Color.Red);
+      selColor = new Color4(System.Drawing.Color.Red);
       selected = false;
       referencePlane = null;
       stayOnTop = false;

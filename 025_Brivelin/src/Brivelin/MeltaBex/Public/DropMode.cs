@@ -22,5 +22,9 @@ namespace Brivelin.MeltaBex.Public
 		/// Drops everywhere (the .cyg flag CYG_GEO_DROP_ALL).
 		/// </summary>
 		All,
+		/// <summary>
+		/// The node's own default: it is dropped once it has been selected.
+		/// </summary>
+		DropAfterSelection,
 	}
 }

@@ -10,6 +10,7 @@ using Brivelin.PrilaZo.Win32;
 using Brivelin.MeltaBex.Collections;
 using Brivelin.MeltaBex.Files;
 using Brivelin.Preview;
+using GLRenderer = Brivelin.MeltaBex.Public.IRendererImage;
 
 namespace Brivelin.MeltaBex.Public
 {
@@ -520,7 +521,7 @@ namespace Brivelin.MeltaBex.Public
 
 		public static ITexture LoadTexture(string fileName)
 		{
-			return LoadTexture(fileName, FileTypeCategoryType.Undefined);
+			return LoadTexture(fileName, FileTypeCategoryType.Unknown);
 		}
 
 		public static ITexture LoadTexture(string fileName, FileTypeCategoryType fileTypeCategory)
@@ -529,17 +530,17 @@ namespace Brivelin.MeltaBex.Public
 			{
 				if (PathListItem.IsRelativePath(fileName))
 				{
-					if (fileTypeCategory == FileTypeCategoryType.Texture)
+					if (fileTypeCategory == FileTypeCategoryType.Textures)
 					{
-						fileName = IOManager.IOCategories[FileTypeCategoryType.Texture].DefaultPaths.GetAbsolutePath(fileName);
+						fileName = IOManager.IOCategories[FileTypeCategoryType.Textures].DefaultPaths.GetAbsolutePath(fileName);
 					}
-					else if (fileTypeCategory == FileTypeCategoryType.Background)
+					else if (fileTypeCategory == FileTypeCategoryType.Backgrounds)
 					{
-						fileName = IOManager.IOCategories[FileTypeCategoryType.Background].DefaultPaths.GetAbsolutePath(fileName);
+						fileName = IOManager.IOCategories[FileTypeCategoryType.Backgrounds].DefaultPaths.GetAbsolutePath(fileName);
 					}
 					// A failed category lookup yields null, and the general texture paths are then
 					// used as a fallback.
-					if ((fileTypeCategory == FileTypeCategoryType.Undefined) || (fileName == null))
+					if ((fileTypeCategory == FileTypeCategoryType.Unknown) || (fileName == null))
 					{
 						fileName = IOManager.IORegistry[CyFileType.Texture].DefaultPaths.GetAbsolutePath(fileName);
 					}
@@ -565,17 +566,17 @@ namespace Brivelin.MeltaBex.Public
 				}
 
 				string relativeName = null;
-				if (fileTypeCategory == FileTypeCategoryType.Texture)
+				if (fileTypeCategory == FileTypeCategoryType.Textures)
 				{
-					relativeName = IOManager.IOCategories[FileTypeCategoryType.Texture].DefaultPaths.GetRelativePath(fileName);
+					relativeName = IOManager.IOCategories[FileTypeCategoryType.Textures].DefaultPaths.GetRelativePath(fileName);
 				}
-				else if (fileTypeCategory == FileTypeCategoryType.Background)
+				else if (fileTypeCategory == FileTypeCategoryType.Backgrounds)
 				{
-					relativeName = IOManager.IOCategories[FileTypeCategoryType.Background].DefaultPaths.GetRelativePath(fileName);
+					relativeName = IOManager.IOCategories[FileTypeCategoryType.Backgrounds].DefaultPaths.GetRelativePath(fileName);
 				}
 				// Falls back to the general texture paths when no category applies or the category
 				// path gives no relative name.
-				if ((fileTypeCategory == FileTypeCategoryType.Undefined) || (relativeName == null))
+				if ((fileTypeCategory == FileTypeCategoryType.Unknown) || (relativeName == null))
 				{
 					relativeName = IOManager.IORegistry[CyFileType.Texture].DefaultPaths.GetRelativePath(fileName);
 				}
@@ -1448,7 +1449,7 @@ namespace Brivelin.MeltaBex.Public
 		{
 			try
 			{
-				ISceneGraph sg = new SceneGraph();
+				ISceneGraph sg = new SceneGraph.SceneGraph();
 				_sceneGraphs.Add(sg);
 				return sg;
 			}
@@ -1528,7 +1529,7 @@ namespace Brivelin.MeltaBex.Public
 		{
 			try
 			{
-				ISceneGraph sg = new SceneGraph();
+				ISceneGraph sg = new SceneGraph.SceneGraph();
 				foreach (ISceneNode node in theNodes)
 				{
 					sg.AddObject(node);
@@ -1628,7 +1629,7 @@ namespace Brivelin.MeltaBex.Public
 		{
 			try
 			{
-				ISceneGraph sg = new SceneGraph();
+				ISceneGraph sg = new SceneGraph.SceneGraph();
 				ISceneNode node = CreateSceneNode("");
 				node.Material = theMaterial;
 				sg.AddObject(node);
@@ -1716,7 +1717,7 @@ namespace Brivelin.MeltaBex.Public
 
 				// The base factory must be first in the list, since the built-in materials below
 				// are created through index 0.
-				_materialFactories.Add(new BaseMaterialFactory());
+				_materialFactories.Add(new Brivelin.MeltaBex.Internal.DefMaterialFactory());
 
 				_defaultMaterial = _materialFactories[0].CreateMaterial();
 				_defaultMaterial.Name = ResourceHelper.GetString("");
@@ -1740,36 +1741,34 @@ namespace Brivelin.MeltaBex.Public
 				IOManager.IORegistry[CyFileType.Material].Loaders.Add(new BaseMaterialLoader());
 				IOManager.IORegistry[CyFileType.Material].Writers.Add(new BaseMaterialWriter());
 
-				_textureFactories.Add(new BaseTextureFactory());
-				IOManager.IORegistry[CyFileType.Texture].Loaders.Add(new BaseTextureLoader());
-				IOManager.IORegistry[CyFileType.Texture].Writers.Add(new BaseTextureWriter());
+				_textureFactories.Add(new Brivelin.MeltaBex.Internal.DefTextureFactory());
+				IOManager.IORegistry[CyFileType.Texture].Loaders.Add(new A.TextureLoader());
+				IOManager.IORegistry[CyFileType.Texture].Writers.Add(new A.TextureWriter());
 
 				_sceneNodeFactories.Add(new GroupNodeFactory());
-				_sceneNodeFactories.Add(new GeometryNodeFactory());
-				_sceneNodeFactories.Add(new SceneNodeReferenceFactory());
-				_sceneNodeFactories.Add(new AmbientLightNodeFactory());
-				_sceneNodeFactories.Add(new DirectionalLightNodeFactory());
-				_sceneNodeFactories.Add(new SpotLightNodeFactory());
-				_sceneNodeFactories.Add(new PositionalLightNodeFactory());
-				_sceneNodeFactories.Add(new CameraNodeFactory());
-				_sceneNodeFactories.Add(new BoxNodeFactory());
-				_sceneNodeFactories.Add(new SphereNodeFactory());
-				_sceneNodeFactories.Add(new CylinderNodeFactory());
-				_sceneNodeFactories.Add(new PlaneNodeFactory());
-				_sceneNodeFactories.Add(new ProceduralBuildingNodeFactory());
-				_sceneNodeFactories.Add(new TextNodeFactory());
-				_sceneNodeFactories.Add(new GridNodeFactory());
+				_sceneNodeFactories.Add(new BallNodeFactory());
+				_sceneNodeFactories.Add(new A.SceneNodeReferenceFactory());
+				_sceneNodeFactories.Add(new A.AmbientLightCreator());
+				_sceneNodeFactories.Add(new A.DirectionalLightCreator());
+				_sceneNodeFactories.Add(new A.SpotLightCreator());
+				_sceneNodeFactories.Add(new A.OmniLightCreator());
+				_sceneNodeFactories.Add(new A.CameraNodeCreator());
+				_sceneNodeFactories.Add(new A.BoxNodeFactory());
+				_sceneNodeFactories.Add(new A.EllipsoidNodeFactory());
+				_sceneNodeFactories.Add(new A.ConeNodeFactory());
+				_sceneNodeFactories.Add(new A.TorusNodeFactory());
+				_sceneNodeFactories.Add(new A.LightNodeCreator());
+				_sceneNodeFactories.Add(new MaterialPreviewNodeFactory());
+				_sceneNodeFactories.Add(new CachedGeometryNodeFactory());
 
 				IOManager.IORegistry[CyFileType.Object].Loaders.Add(new CygSceneNodeLoader());
 				IOManager.IORegistry[CyFileType.Object].Writers.Add(new CYGObjectWriter());
 
-				_rendererFactories.Add(new GLRendererFactory());
-				_rendererFactories.Add(new GLOffscreenRendererFactory());
-				_rendererFactories.Add(new GLSelectionRendererFactory());
+				_rendererFactories.Add(new A.RendererFactory());
 
 				// Runs last so a failure here leaves _initialized false after the registrations
 				// above are done.
-				GLExtensions.Initialize();
+				new Brivelin.MeltaBex.Renderer.OpenGLProperties(true);
 
 				_initialized = true;
 			}

@@ -10,6 +10,10 @@ namespace Brivelin.MeltaBex.Public
     /// </summary>
     Planar,
     Cylinder,
-    Sphere
+    Sphere,
+    /// <summary>
+    /// Box mapping: each face is projected along its main axis.
+    /// </summary>
+    Cuboid
   };
 }

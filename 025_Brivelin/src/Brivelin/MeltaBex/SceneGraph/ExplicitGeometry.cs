@@ -7,10 +7,11 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.MeltaBex.Collections;
 using Brivelin.MeltaBex.Geometry;
 using Brivelin.MeltaBex.Public;
+using A;
 
 namespace Brivelin.MeltaBex.SceneGraph
 {
-    internal class ExplicitGeometry : NameContainer, IGeometryNode, IDisplayList
+    internal class ExplicitGeometry : global::A.NY, IGeometryNode, IDisplayList
     {
         // local bounds
         private IBounds m_Bounds;

@@ -4,7 +4,6 @@ using Brivelin.MeltaBex.Public;
 using Tao.OpenGl;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath;
-using Brivelin.MeltaBex.Public.Nodes;
 
 namespace MeltaBex.Renderers.OpenGLRenderer
 {
