@@ -6,6 +6,7 @@ using Brivelin.MeltaBex.Collections;
 using Brivelin.MeltaBex.Files;
 using Brivelin.MeltaBex.Public;
 using Brivelin.MeltaBex.Renderer;
+using Brivelin.PrilaZo.IO;
 using Xunit;
 
 namespace Brivelin.MeltaBex.Tests
@@ -14,6 +15,7 @@ namespace Brivelin.MeltaBex.Tests
     {
         static SceneTests()
         {
+            IOManager.Initialize();
             SceneManager.StartupInitialize();
         }
 
@@ -21,6 +23,11 @@ namespace Brivelin.MeltaBex.Tests
         static IGeometryNode NewBox()
         {
             return (IGeometryNode)SceneManager.CreateSceneNode("#241340");
+        }
+
+        static ISceneNode Load(string path)
+        {
+            return ((ISceneNodeLoader)new CygSceneNodeLoader()).Load(path);
         }
 
         static double Area(IDisplayList list)
@@ -40,22 +47,23 @@ namespace Brivelin.MeltaBex.Tests
         [Fact]
         public void SceneWrittenToCygLoadsBackWithItsNodesAndMaterial()
         {
-            IGroupNode group = SceneManager.CreateGroupNode();
+            IGroupNode group = (IGroupNode)SceneManager.CreateSceneNode("GroupNode");
             IGeometryNode box = NewBox();
-            IMaterial red = SceneManager.CreateBaseMaterial();
+            IMaterial red = SceneManager.CreateMaterial(SceneManager.DefaultMaterial.Factory.Name);
             red.BaseColor = new Color4(1.0, 0.0, 0.0);
             box.Material = red;
             group.AddChild(box);
             string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".cyg");
             try
             {
-                Assert.True(new CYGObjectWriter().Write(group, path));
-                ISceneNode loaded = new CygSceneNodeLoader().Load(path);
+                Assert.True(((ISceneNodeWriter)new CYGObjectWriter()).Write(group, path));
+                ISceneNode loaded = Load(path);
 
                 Assert.NotNull(loaded);
                 IGeometryNode geo = loaded as IGeometryNode ?? (IGeometryNode)loaded.GetChild(0);
                 Assert.Equal(box.DisplayList.FaceCount, geo.DisplayList.FaceCount);
-                Assert.Equal(0, geo.Material.BaseColor.CompareTo(red.BaseColor, 1.0 / 256.0));
+                Color4 c = geo.Material.BaseColor;
+                Assert.Equal(new[] { 1.0, 0.0, 0.0 }, new[] { c.r, c.g, c.b });
             }
             finally
             {
@@ -71,7 +79,7 @@ namespace Brivelin.MeltaBex.Tests
             try
             {
                 ISceneNode loaded = null;
-                Exception error = Record.Exception(() => loaded = new CygSceneNodeLoader().Load(path));
+                Exception error = Record.Exception(() => loaded = Load(path));
                 Assert.True(error != null || loaded == null);
             }
             finally
@@ -98,7 +106,7 @@ namespace Brivelin.MeltaBex.Tests
         [Fact]
         public void LShapedPolygonTessellatesIntoTrianglesCoveringItsArea()
         {
-            IGeometryNode node = SceneManager.CreateGeometryNode();
+            IGeometryNode node = (IGeometryNode)SceneManager.CreateSceneNode("BallNode");
             double[,] l = { { 0, 0 }, { 2, 0 }, { 2, 1 }, { 1, 1 }, { 1, 2 }, { 0, 2 } };
             for (int i = 0; i < 6; i++)
                 node.AddVertex(l[i, 0], l[i, 1], 0, 0, 0, 1, 0, 0);

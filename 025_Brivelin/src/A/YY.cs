@@ -1,35 +1,38 @@
+using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
-using Brivelin.MeltaBex.SceneGraph;
 
 namespace A
 {
 	/// <summary>
-	/// Base of the generated geometry nodes (box, cone, ellipsoid, torus): L builds the mesh from
-	/// the node's own parameters, P rebuilds it after a parameter changed.
+	/// Base of the generated geometry nodes (box, cone, ellipsoid, torus): a cached geometry node
+	/// whose mesh L builds from the node's own parameters; P marks it stale and rebuilds it after a
+	/// parameter changed. Vertices given from outside (for example by a loader) are ignored.
 	/// </summary>
-	internal abstract class YY : ExplicitGeometry
+	internal abstract class YY : CachedGeometryNode
 	{
 		protected YY(ISceneNodeFactory factory) : base(factory)
 		{
-			P(true);
 		}
 
 		/// <summary>
-		/// Clears the mesh; overrides call this first, then add their vertices and faces.
+		/// Overrides add their vertices and faces; the geometry is cleared before.
 		/// </summary>
 		protected virtual void L()
 		{
-			ClearGeometry();
+		}
+
+		protected override void GenerateGeometry()
+		{
+			L();
 		}
 
 		/// <summary>
-		/// Rebuilds the mesh when rebuild is set, and invalidates the bounds.
+		/// Rebuilds the mesh when rebuild is set.
 		/// </summary>
 		protected void P(bool rebuild)
 		{
-			if (!rebuild) return;
-			L();
-			InvalidateBounds(true);
+			GeometryCorrect = rebuild;
+			UpdateCachedGeometry();
 		}
 	}
 }

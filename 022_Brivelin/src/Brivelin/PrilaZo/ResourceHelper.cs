@@ -34,7 +34,9 @@ namespace Brivelin.PrilaZo
 		public static string GetString( string name )
 		{
 			// Returns null when no resource has that name.
-			return ( stringResources.GetString( name ) );
+			try { return ( stringResources.GetString( name ) ); }
+			// The string resources are not in the sources: the key is the text.
+			catch ( MissingManifestResourceException ) { return name; }
 		}
 
         public static Guid GetGuid( string guidName )

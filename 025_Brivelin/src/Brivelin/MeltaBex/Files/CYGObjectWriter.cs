@@ -367,15 +367,15 @@ namespace Brivelin.MeltaBex.Files
 					// The option values are unboxed directly. If an entry is missing or has
 					// another type, an exception is thrown and the whole write fails through the
 					// outer catch.
-					if ((bool)options[options.Properties[0].Name])
+					if ((bool)options[options.Properties[0].Key])
 					{
 						try
 						{
 							// Any failure while creating the preview is swallowed, so the file is
 							// still written without a preview chunk.
-							Bitmap tmp = SceneManager.CreatePreviewForObject(snl, (int)options[options.Properties[1].Name], (int)options[options.Properties[2].Name]);
+							Bitmap tmp = SceneManager.CreatePreviewForObject(snl, (int)options[options.Properties[1].Key], (int)options[options.Properties[2].Key]);
 							FileChunk c = BrivelinFile.CreatePreviewChunk(tmp, tmpRootNodeName);
-							fc.Chunks.Add(c);
+							if (c != null) fc.Chunks.Add(c);
 							tmp.Dispose();
 						}
 						catch { }
