@@ -3,7 +3,6 @@ using System.Collections;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex.Public;
 using NineRays.Obfuscator;
-using NineRays.Serializer;
 using NineRays.Translator;
 
 namespace Brivelin.MeltaBex.Collections
@@ -13,7 +12,7 @@ namespace Brivelin.MeltaBex.Collections
     /// </summary>
     /// <see cref="ISceneNodeList"/>
     [Serializable]
-    public class SceneNodeList : ISceneNodeList
+    public class SceneNodeList : ISceneNodeList, IList
         {
         #region Data
 

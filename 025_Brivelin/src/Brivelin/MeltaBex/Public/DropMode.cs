@@ -18,5 +18,13 @@ namespace Brivelin.MeltaBex.Public
 		/// </summary>
 		Floor,
 		Ceiling,
+		/// <summary>
+		/// Drops everywhere (the .cyg flag CYG_GEO_DROP_ALL).
+		/// </summary>
+		All,
+		/// <summary>
+		/// The node's own default: it is dropped once it has been selected.
+		/// </summary>
+		DropAfterSelection,
 	}
 }
