@@ -20,6 +20,8 @@ namespace Brivelin.CySolid.Tests
         [Fact]
         public void BoxHasSixFacesTwelveTrianglesAndItsSize()
         {
+            Brivelin.PrilaZo.IO.IOManager.Initialize();
+            SceneManager.StartupInitialize();
             Solid box = Solid.CreateBox(new Vector3(1, 2, 3));
             Assert.Equal(6, box.FacesPolys().Count);
             var node = (IGeometryNode)box.VisualizationObject(null);
