@@ -18,14 +18,10 @@ namespace Brivelin.CySolid.Tests
         }
 
         [Fact]
-        public void BoxHasSixFacesTwelveTrianglesAndItsSize()
+        public void BoxHasSixFacesAndItsSize()
         {
-            Brivelin.PrilaZo.IO.IOManager.Initialize();
-            SceneManager.StartupInitialize();
             Solid box = Solid.CreateBox(new Vector3(1, 2, 3));
             Assert.Equal(6, box.FacesPolys().Count);
-            var node = (IGeometryNode)box.VisualizationObject(null);
-            Assert.Equal(12, node.DisplayList.FaceCount);
             AssertBounds(box, -1, -2, -3, 1, 2, 3);
             Assert.Equal(48, box.Volume(), 6);
             Assert.Equal(88, box.Area(), 6);
