@@ -193,7 +193,7 @@ namespace Brivelin.CyNcStruct
 
         #region GeneralSettings
 
-        internal override bool L(NcBaseSolid solid)
+        internal override bool CombineSolid(NcBaseSolid solid)
         {
             try
             {
@@ -212,7 +212,7 @@ namespace Brivelin.CyNcStruct
                 }
 
                 else
-                    return base.L(solid);
+                    return base.CombineSolid(solid);
             }
 
             catch (Exception LogE)
@@ -314,7 +314,7 @@ namespace Brivelin.CyNcStruct
 
         #region Calculate Objects
 
-        internal override void M()
+        internal override void ComputeLocalMatrix()
         {
             double iPlankWidth, iPlankHeight;
             Vector3 iV;
@@ -322,7 +322,7 @@ namespace Brivelin.CyNcStruct
 
             try
             {
-                base.M();
+                base.ComputeLocalMatrix();
 
                 if (mRefpage != eRefPageTyp.eNULL)
                 {
@@ -378,9 +378,9 @@ namespace Brivelin.CyNcStruct
         {
             // Only eSolidsNoGenerate from the generating-level filter has an effect; every other
             // case gives eSUB.
-            if (NcTree.ag != null)
+            if (NcTree.mPlacingFilter != null)
             {
-                NcNodeFilterBase filterBase = NcTree.ag.FindEntry(this);
+                NcNodeFilterBase filterBase = NcTree.mPlacingFilter.FindEntry(this);
                 if (filterBase != null)
                 {
                     NcGenLevelElement gle = filterBase.Tag as NcGenLevelElement;
@@ -432,7 +432,7 @@ namespace Brivelin.CyNcStruct
                     else
                     {
                         // A solid that fails to merge stays on the child.
-                        if (L(pc))
+                        if (CombineSolid(pc))
                         {
                             pc.SolidObject = null;
                         }
@@ -449,7 +449,7 @@ namespace Brivelin.CyNcStruct
         /// <remarks>
         /// Compare nur mIsForCompare-Att
         /// </remarks>
-        internal override bool P(NcBaseObj obj)
+        internal override bool CompareParameter(NcBaseObj obj)
         {
             // Only attributes flagged for comparison on both sides are checked,
             // case-insensitively. Names missing here or non-node objects count as equal.

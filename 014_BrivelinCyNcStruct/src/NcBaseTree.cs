@@ -17,6 +17,10 @@ namespace Brivelin.CyNcStruct
         /// Wird von der UI benötigt.
         /// </summary>
         private NcBaseTree mParentTree;
+        /// <summary>
+        /// Baum des Gastgebers; ist er gesetzt, sucht die Parameterauswertung dessen Wurzelparameter statt der eigenen.
+        /// </summary>
+        internal NcBaseTree mHostNcObj;
         #endregion
 
         /// <summary>
@@ -137,14 +141,14 @@ namespace Brivelin.CyNcStruct
                 if (root == null) root = this.Root;
 
                 // Pre-order: a node is added before its children.
-                if (((NcBaseNode)root).W(filter))
+                if (((NcBaseNode)root).IsInFilter(filter))
                     nodeList.Add(root);
 
                 for (int i = 0; i < root.ClientCount; i++)
                 {
                     // The result of a subtree search is ignored, so a failing subtree is skipped
                     // while the search goes on.
-                    FindNodes(((NcBaseNode)root).W(i), filter, ref nodeList);
+                    FindNodes(((NcBaseNode)root).GetClientNode(i), filter, ref nodeList);
                 }
                 return(true);
             }

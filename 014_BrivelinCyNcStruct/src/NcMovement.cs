@@ -245,9 +245,9 @@ namespace Brivelin.CyNcStruct
             {
                 // Errors are swallowed. A value that fails keeps its previous number, and the axes
                 // after it are skipped.
-                this.mValX.L(baseObj, parentParaList);
-                this.mValY.L(baseObj, parentParaList);
-                this.mValZ.L(baseObj, parentParaList);
+                this.mValX.ComputeValues(baseObj, parentParaList);
+                this.mValY.ComputeValues(baseObj, parentParaList);
+                this.mValZ.ComputeValues(baseObj, parentParaList);
             }
             catch
             {
@@ -436,11 +436,11 @@ namespace Brivelin.CyNcStruct
                 double ff = Math.PI / 180.0;
                 // Each axis is evaluated and converted in turn. An exception stops the remaining
                 // axes without being reported.
-                this.mValX.L(baseObj, parentParaList);
+                this.mValX.ComputeValues(baseObj, parentParaList);
                 this.mValX.dVal = this.mValX.dVal * ff;
-                this.mValY.L(baseObj, parentParaList);
+                this.mValY.ComputeValues(baseObj, parentParaList);
                 this.mValY.dVal = this.mValY.dVal * ff;
-                this.mValZ.L(baseObj, parentParaList);
+                this.mValZ.ComputeValues(baseObj, parentParaList);
                 this.mValZ.dVal = this.mValZ.dVal * ff;
             }
             catch

@@ -108,7 +108,7 @@ using Brivelin.CyMath;
 							// For left and right mounting, width and height sit swapped in the
 							// parent's parameter slots: BreiteAussen reads slot 2 and HoeheAussen
 							// reads slot 1, while the other positions use 1 and 2.
-							switch (pCurrNode.GetTranslationMountingPos(bIsInnerNode))
+							switch (pCurrNode.GetRefPageTyp(bIsInnerNode))
 							{
 								case eRefPageTyp.eLeft:
 								case eRefPageTyp.eRight:
@@ -261,9 +261,9 @@ using Brivelin.CyMath;
 				}// else nothing to parse
 
 				TextCalculatorResult result = new TextCalculatorResult();
-				double v = TextCalculator.Calculate(cStr,ref result);
+				double v = TextCalculator.Calculate(cStr,out result);
 				// mdVal is only overwritten on a successful calculation.
-				if (result == TextCalculatorResult.eOK)
+				if (result == TextCalculatorResult.Ok)
 				{
 					mdVal = v;
 				}

@@ -21,7 +21,7 @@ namespace Brivelin.CyNcStruct
 	 ///		Performs operations like creating Solids and 
 	 ///		computing matrices.
 	 /// </sumary>
-	 public class NcTree : NcBaseTree
+	 public partial class NcTree : NcBaseTree
 	 {
 		// Filters
 		internal static NcNodeFilterCollection mPlacingFilter = null;
@@ -311,7 +311,7 @@ namespace Brivelin.CyNcStruct
             }
           }
           // rebuild redundant tree
-          bool r1 = mRedundantTree.BuildMain(null);
+          bool r1 = mRedundantTree.ComputeTree(null);
           
           // Solids are built while the CrossReferences still point into the redundant tree; the
           // links are cleared and the tree disposed only after that.
@@ -418,7 +418,7 @@ namespace Brivelin.CyNcStruct
 				if (turbo)
 				{ bResult = BuildRedundantClone(root); }
 				else
-				{ bResult = BuildMain(root); }
+				{ bResult = ComputeTree(root); }
 				
 				if (bResult)
 				{
@@ -481,7 +481,7 @@ namespace Brivelin.CyNcStruct
 				int movIdent = xRM.Movements.Add(new NcMovementTranslation(new Vector3(0.0, thickness, thickness)));
                 // Movements are computed before Typ is set and before the node is added to the
                 // tree's clients.
-                bool result = ((NcBaseObj)xRM).ComputeMovementsAndParameter();
+                bool result = ((NcBaseObj)xRM).ComputeParameterAndMovements();
 
 				if (leftOrRight == (int)Brivelin.CySolid.eLeftOrRight.eLeft)
 				{ xRM.Typ = (int)eNodeTyp.eTemplateVergeLeft; }
@@ -523,7 +523,7 @@ namespace Brivelin.CyNcStruct
 				sCR.Movements.AddTranslation("0.0", "", "");
 
 				xRM.Solids.Add(sCR);
-				((NcBaseObj)xRM).ComputeMovementsAndParameter();
+				((NcBaseObj)xRM).ComputeParameterAndMovements();
 				int id = newTree.Root.Clients.Add(xRM);
 				return xRM;
 			}
@@ -593,7 +593,7 @@ namespace Brivelin.CyNcStruct
 
 				// Here movements are computed before the solid is added to Solids, unlike the
 				// ridge template, which adds the solid first.
-				bool xRMResult = ((NcBaseObj)xRM).ComputeMovementsAndParameter();
+				bool xRMResult = ((NcBaseObj)xRM).ComputeParameterAndMovements();
                                 
 				int solID1 = xRM.Solids.Add(sRR);
 

@@ -158,15 +158,15 @@ namespace Brivelin.CyNcStruct
 			
 			// A parent tree is listed first as a "Joints" label and then its root as a separate
 			// top-level node, so both come before the main root.
-			if(tree.Parent != null)	
+			if(tree.ParentTree != null)	
 			{
 				TreeNode _tnZAxis = new TreeNode("Joints");
 				int _iAddRes1 = f_treeView.Nodes.Add(_tnZAxis);
 
-				TreeNode _tnZJoint = new TreeNode(tree.Parent.Root.Name);
+				TreeNode _tnZJoint = new TreeNode(tree.ParentTree.Root.Name);
 				int _iAddRes2 = f_treeView.Nodes.Add(_tnZJoint);
 				
-				Fill(tree.Parent.Root, _tnZJoint);
+				Fill(tree.ParentTree.Root, _tnZJoint);
 			}
 
 
@@ -326,7 +326,7 @@ namespace Brivelin.CyNcStruct
 			{
 				// Prepare runs before the view is built, so parameter values shown as "-> value"
 				// are the evaluated ones. Its result is ignored.
-				bool _bRes = f_tree.Prepare(null);
+				bool _bRes = f_tree.BuildUsingOnlyMainBoughs(null);
 				Fill(f_tree);
 				return true;
 			}

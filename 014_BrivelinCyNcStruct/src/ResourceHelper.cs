@@ -33,7 +33,9 @@ namespace Brivelin.CyNcStruct
     {
       // Resolves against the current UI culture. When the name is not found, ResourceManager
       // returns null.
-      return manager.GetString(name) ;
+      // The resources are not in the sources: without them the name comes back.
+      try { return manager.GetString(name) ; }
+      catch (MissingManifestResourceException) { return name; }
     }
 	}
 }

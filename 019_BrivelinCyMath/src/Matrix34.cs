@@ -56,6 +56,15 @@ namespace Brivelin.CyMath
         }
 
         /// <summary>
+        /// The entries column by column: 0..2 the x direction, 3..5 y, 6..8 z, 9..11 the origin.
+        /// </summary>
+        public double this[int index]
+        {
+            get { return m[index % 3, index / 3]; }
+            set { m[index % 3, index / 3] = value; }
+        }
+
+        /// <summary>
         /// The image of the origin.
         /// </summary>
         public Vector3 Origin

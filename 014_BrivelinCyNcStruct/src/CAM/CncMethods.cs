@@ -1,18 +1,10 @@
 using System;
 
 using Brivelin.CyMath;
-using Brivelin.CyMath.Trans;
-using Brivelin.CyMath.TCP;
-using Brivelin.CyMath.BRep;
 
 using Brivelin.CySolid;
-using Brivelin.CySolid.Curves;
 using Brivelin.CyMath.Geo3D;
 
-using Brivelin.CyMath.Drawing3D;
-using Brivelin.CyMath.Drawing3D.G3D;
-using Brivelin.PrilaZo.MainApp;
-using Brivelin.PrilaZo.ObjectModel;
 
 namespace Brivelin.CyNcStruct.CAM
 {

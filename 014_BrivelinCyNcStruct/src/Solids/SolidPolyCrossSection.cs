@@ -9,8 +9,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
 using Brivelin.CySolid;
 using Brivelin.CyNcStruct.Resources;
-using Brivelin.CyNcTools.Editable;
-using Brivelin.CyNcTools.Editable.Converters;
 
 namespace Brivelin.CyNcStruct.Solids
 {
@@ -94,12 +92,12 @@ namespace Brivelin.CyNcStruct.Solids
 
     //--------
 
-    internal override bool Cmp(NcBaseObj other, double tol)
+    internal override bool CompareParameter(NcBaseObj other, double tol)
     {
       SolidPolyCrossSection o = other as SolidPolyCrossSection;
       if(o == null) return false;
       //
-      if (!base.Cmp(other, tol)) return false;
+      if (!base.CompareParameter(other, tol)) return false;
 
       //
       if (this.mPolyYKoords.Count != o.mPolyYKoords.Count) return false;
@@ -117,11 +115,11 @@ namespace Brivelin.CyNcStruct.Solids
       return true;
     }
 
-    internal override bool SolveParas()
+    internal override bool ComputeParameterAndMovements()
     {
       try
       {
-        base.SolveParas();
+        base.ComputeParameterAndMovements();
         //
        NcBaseObj   parentSolid = this.mParentObj as NcBaseObj;
        NcParaCollection localParas = null;
@@ -162,7 +160,7 @@ namespace Brivelin.CyNcStruct.Solids
       {
         int i = poly2.Points.Add(new Brivelin.CyMath.Vector2(mPolyYKoords[k].mVal.dVal, mPolyZKoords[k].mVal.dVal));
       }
-      poly2.Winding = Util.WindingRule.WINDING_NONZERO;
+      poly2.Winding = Util.WindingRule.None;
 
       // x-Koordinate für 3D-Poly einsetzen
 

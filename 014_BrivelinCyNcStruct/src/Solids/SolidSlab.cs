@@ -77,11 +77,11 @@ namespace Brivelin.CyNcStruct.Solids
     /// Compares vertex coordinates by their evaluated values, within tol, on top of the base
     /// comparison.
     /// </summary>
-    internal override bool Equals(NcBaseObj obj, double tol)
+    internal override bool CompareParameter(NcBaseObj obj, double tol)
     {
       SolidSlab _other = obj as SolidSlab;
       if(_other == null) return false;
-      if(!base.Equals(obj,tol)) return false;
+      if(!base.CompareParameter(obj,tol)) return false;
 
 			int _cnt = this.mPolyXKoords.Count;
       if(_cnt != _other.mPolyXKoords.Count) return false;
@@ -99,11 +99,11 @@ namespace Brivelin.CyNcStruct.Solids
       return true;
     }
     
-    internal override bool Prepare()
+    internal override bool ComputeParameterAndMovements()
 		{
       try
       {
-        bool _bRes = base.Prepare();
+        bool _bRes = base.ComputeParameterAndMovements();
         
         // evaluate mPolyX/YKoords
         NcBaseObj _par = this.mParentObj as NcBaseObj;
@@ -140,7 +140,7 @@ namespace Brivelin.CyNcStruct.Solids
         // Assumes mPolyYKoords has at least as many entries as mPolyXKoords.
         int _xx = _poly.Points.Add(new Vector2(mPolyXKoords[_i].mVal.dVal, mPolyYKoords[_i].mVal.dVal));
       }
-      _poly.Winding = Util.WindingRule.Undef;
+      _poly.Winding = Util.WindingRule.None;
 
       int _ptCnt  = _poly.Points.Count;
       Poly3 _bPoly = new Poly3();

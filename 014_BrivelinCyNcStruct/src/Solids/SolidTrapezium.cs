@@ -9,8 +9,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
 using Brivelin.CySolid;
 using Brivelin.CyNcStruct.Resources;
-using Brivelin.CyNcTools.Editable;
-using Brivelin.CyNcTools.Editable.Converters;
 
 namespace Brivelin.CyNcStruct.Solids
 {

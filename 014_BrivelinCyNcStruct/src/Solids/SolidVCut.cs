@@ -9,8 +9,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
 using Brivelin.CySolid;
 using Brivelin.CyNcStruct.Resources;
-using Brivelin.CyNcTools.Editable;
-using Brivelin.CyNcTools.Editable.Converters;
 
 namespace Brivelin.CyNcStruct.Solids
 {
@@ -77,9 +75,9 @@ namespace Brivelin.CyNcStruct.Solids
         double lenX = this.Parameter[0].mVal.dVal;
         double widthY = this.Parameter[1].mVal.dVal;
         double heightZ = this.Parameter[2].mVal.dVal;
-        if (Util.IsZero(lenX)) return null;
-        if (Util.IsZero(widthY)) return null;
-        if (Util.IsZero(heightZ)) return null;
+        if (Util.NearZero(lenX)) return null;
+        if (Util.NearZero(widthY)) return null;
+        if (Util.NearZero(heightZ)) return null;
 
         //
         double conv = Math.PI / 180;

@@ -3,8 +3,6 @@ using Brivelin.PrilaZo;
 using Brivelin.CyMath;
 using Brivelin.CySolid;
 using Brivelin.CyNcStruct.Resources;
-using Brivelin.CyNcTools.Editable;
-using Brivelin.CyNcTools.Editable.Converters;
 
 namespace Brivelin.CyNcStruct.Solids
 {

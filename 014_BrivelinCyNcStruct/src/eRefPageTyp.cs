@@ -1,0 +1,21 @@
+using System;
+
+namespace Brivelin.CyNcStruct
+{
+    /// <summary>
+    /// Bezugsseite eines Teils an seiner Vaterbohle. eLeft bis eTop sind die vier Seiten im
+    /// Drehsinn (1 bis 4); GetRefPage addiert sie als Drehungen.
+    /// </summary>
+    [Serializable]
+    public enum eRefPageTyp
+    {
+        eNULL = 0,
+        eLeft = 1,
+        eBottom = 2,
+        eRight = 3,
+        eTop = 4,
+        eFront = 5,
+        eBack = 6,
+        eCenter = 7
+    }
+}
