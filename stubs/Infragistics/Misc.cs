@@ -14,7 +14,10 @@ namespace Infragistics.Win.Misc
         public void EndInit() { }
         public GroupBoxHeaderPosition HeaderPosition { get; set; }
         public GroupBoxViewStyle ViewStyle { get; set; }
-        public UIElementBorderStyle BorderStyle { get; set; }
+        public GroupBoxBorderStyle BorderStyle { get; set; }
+        public Appearance Appearance { get; set; } = new Appearance();
+        public bool SupportThemes { get; set; }
+        public DefaultableBoolean UseOsThemes { get; set; }
         public Appearance ContentAreaAppearance { get; set; } = new Appearance();
         public Appearance HeaderAppearance { get; set; } = new Appearance();
     }

@@ -14,7 +14,7 @@ namespace Infragistics.Win.UltraWinTabs
 namespace Infragistics.Win.UltraWinTabControl
 {
     public enum ViewStyle { Default, Standard, Office2003, Office2007, VisualStudio2005, VisualStudio2008, VisualStudio2012 }
-    public enum UltraTabControlStyle { Default, Flat, PropertyPage, VisualStudio2005, Wizard }
+    public enum UltraTabControlStyle { Default, Flat, PropertyPage, VisualStudio2005, Wizard, Office2007Ribbon }
 
     public class Margins
     {
@@ -43,6 +43,7 @@ namespace Infragistics.Win.UltraWinTabControl
         public UltraTab(string key, string text) { Key = key; this.text = text ?? ""; }
         public string Key { get; set; }
         public object Tag { get; set; }
+        public string ForceApplyResources { get; set; }
         public int Index { get { return Owner == null ? -1 : Owner.Tabs.IndexOf(this); } }
         public UltraTabPageControl TabPage { get; set; }
         public string Text { get { return text; } set { text = value ?? ""; if (TabPage != null) TabPage.Text = text; } }
@@ -74,6 +75,13 @@ namespace Infragistics.Win.UltraWinTabControl
     }
     public delegate void SelectedTabChangedEventHandler(object sender, SelectedTabChangedEventArgs e);
 
+    public class ActiveTabChangedEventArgs : EventArgs
+    {
+        public ActiveTabChangedEventArgs(UltraTab tab) { Tab = tab; }
+        public UltraTab Tab { get; }
+    }
+    public delegate void ActiveTabChangedEventHandler(object sender, ActiveTabChangedEventArgs e);
+
     /// <summary>A tab control: the shown pages are those of the visible tabs, in the order of Tabs.</summary>
     public class UltraTabControl : TabControl, System.ComponentModel.ISupportInitialize
     {
@@ -94,6 +102,7 @@ namespace Infragistics.Win.UltraWinTabControl
         public Margins TabPageMargins { get; } = new Margins();
         public DefaultableBoolean ShowButtonSeparators { get; set; }
         public event SelectedTabChangedEventHandler SelectedTabChanged;
+        public event ActiveTabChangedEventHandler ActiveTabChanged;
 
         public new UltraTab SelectedTab
         {
@@ -153,6 +162,7 @@ namespace Infragistics.Win.UltraWinTabControl
         {
             base.OnSelectedIndexChanged(e);
             if (!syncing) SelectedTabChanged?.Invoke(this, new SelectedTabChangedEventArgs(SelectedTab));
+            if (!syncing) ActiveTabChanged?.Invoke(this, new ActiveTabChangedEventArgs(SelectedTab));
         }
     }
 }

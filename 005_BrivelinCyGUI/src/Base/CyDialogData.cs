@@ -9,9 +9,7 @@ using Brivelin.CyGUI;
 using Brivelin.CyGUI.Controls;
 
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Objects;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.Controls;
 
 using Brivelin.CyMath;
 using Brivelin.MeltaBex;

@@ -2,8 +2,6 @@
 
 using System;
 using System.Collections;
-using System.COM;
-using System.COM.Ext;
 using System.ComponentModel;
 using System.ComponentModel.Design;
 using System.ComponentModel.Design.Serialization;
@@ -14,14 +12,8 @@ using System.Windows.Forms;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinTree;
 
-using Brivelin.Os;
-using Brivelin.Game;
-using Brivelin.Graph;
-using Brivelin.Compile;
 
 using Brivelin.CyGUI.Base.Design;
-using Brivelin.CyGUI.Graph;
-using Brivelin.CyGUI.Wizard.Base.Design;
 
 #endregion // Using directives
 

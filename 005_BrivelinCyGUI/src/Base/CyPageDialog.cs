@@ -9,7 +9,6 @@ using System.Security.Permissions;
 using System.Windows.Forms;
 
 using Brivelin.PrilaZo;
-using Brivelin.Extras;
 using Brivelin.Preview;
 
 namespace Brivelin.CyGUI.Base

@@ -8,7 +8,6 @@ namespace Brivelin.CyGUI.Base
 	using System.Drawing;
 	using System.Windows.Forms;
 	using Brivelin.CyGUI.Controls;
-	using Brivelin.CyGUI.DocData;
 	using Brivelin.PrilaZo;
 	/// <summary>
 	/// CyWizard implements a basic and simple wizard.

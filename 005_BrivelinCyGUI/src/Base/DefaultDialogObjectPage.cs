@@ -1,7 +1,6 @@
 using System.Windows.Forms;
 using System.ComponentModel;
 
-using Brivelin.CyGUI.Containers.Interfaces;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
 

@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using Brivelin.CyMath;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyGUI.Events;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.IO;
 using Brivelin.MeltaBex.Geometry;

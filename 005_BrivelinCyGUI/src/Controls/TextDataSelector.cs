@@ -4,7 +4,6 @@ namespace Brivelin.CyGUI.Controls
 	using System.ComponentModel;
 	using System.Drawing;
 	using System.Windows.Forms;
-	using Brivelin.CyGUI.Design;
 	using Brivelin.CyGUI.Drawing;
 	using Brivelin.PrilaZo;
 	using Brivelin.PrilaZo.Resources;

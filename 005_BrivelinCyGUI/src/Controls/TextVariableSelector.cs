@@ -5,7 +5,6 @@ namespace Brivelin.CyGUI.Controls
 	using System.Drawing;
 	using System.Windows.Forms;
 	using Brivelin.CyGUI;
-	using Brivelin.CyGUI.Design;
 	using Brivelin.CyGUI.Drawing;
 	using Brivelin.PrilaZo;
 	using Brivelin.PrilaZo.Resources;

@@ -5,7 +5,6 @@ using System.Windows.Forms;
 using Brivelin.PrilaZo.Win32;
 using ElapsedEventArgs = System.Timers.ElapsedEventArgs;
 using Timer = System.Timers.Timer;
-using Brivelin.CyGUI.Design;
 
 namespace Brivelin.CyGUI.Controls
 {

@@ -1,7 +1,6 @@
 using System;
 using System.Drawing;
 using Brivelin.CyGUI.Properties;
-using Brivelin.CyGUI.Forms.Base;
 using Brivelin.CyGUI.Drawing.CustomHatches;
 using Brivelin.PrilaZo;
 

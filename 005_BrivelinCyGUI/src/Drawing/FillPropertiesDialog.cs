@@ -7,7 +7,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Collections;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.CyMath;
-using Brivelin.CyGUI.Application;
 using Brivelin.PrilaZo.Configuration;
 using Microsoft.Win32;
 

@@ -5,7 +5,6 @@ using System.Windows.Forms;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Collections;
-using Brivelin.PrilaZo.WinForms;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Configuration;
 

@@ -6,7 +6,6 @@ using System.Runtime.Serialization.Formatters.Binary;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.MeltaBex.Visual;
 using Brivelin.CyGUI.Base;
 
 namespace Brivelin.CyGUI.Drawing

@@ -6,7 +6,6 @@ using Brivelin.CyGUI.Controls.ColorSelection;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
 using Infragistics.Win.UltraWinEditors;
-using Brivelin.CyGUI.Forms.Base;
 using Brivelin.CyGUI.Controls;
 
 namespace Brivelin.CyGUI.Drawing

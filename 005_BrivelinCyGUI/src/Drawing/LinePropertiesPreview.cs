@@ -7,7 +7,6 @@ using System.ComponentModel;
 
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.WinForms;
 
 namespace Brivelin.CyGUI.Drawing
 {

@@ -1,6 +1,5 @@
 using Brivelin.CyMath;
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.I18N;
 
 namespace Brivelin.CyGUI.Drawing
 {

@@ -16,10 +16,12 @@ namespace StringProtection {
 				byte[] nameBytes = Convert.FromBase64String(resourceName);
 				resourceName = Encoding.UTF8.GetString(nameBytes, 0, nameBytes.Length);
 				Stream stream = Assembly.GetExecutingAssembly().GetManifestResourceStream(resourceName);
-				data = ResourceDecoder.Decode(97L, stream);
+				// The blob is not in the sources: with no stream there is nothing to decode.
+				if (stream != null) data = ResourceDecoder.Decode(97L, stream);
 			}
 		}
 		internal static String Get(int offset) {
+			if (data == null) return "#" + offset;
 			int length = 0;
 			// The top bits of the first byte set the prefix width: 0 means a 1-byte length (0 to
 			// 127), 10 a 2-byte length and 11 a 4-byte length.

@@ -8,7 +8,6 @@ using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Collections;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.Extensions;
 
 namespace Brivelin.CyGUI.Drawing.CustomHatches
 {

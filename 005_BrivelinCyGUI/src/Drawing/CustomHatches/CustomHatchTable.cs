@@ -4,7 +4,6 @@ using Brivelin.CyGUI.Drawing;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Collections;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.Extensions;
 
 namespace Brivelin.CyGUI.Drawing.CustomHatches
 {

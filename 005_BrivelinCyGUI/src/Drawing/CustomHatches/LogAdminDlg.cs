@@ -6,11 +6,8 @@ using Infragistics.Win.Misc;
 using Infragistics.Win.UltraWinEditors;
 using Brivelin.CyMath;
 using Brivelin.MeltaBex;
-using Brivelin.MeltaBex.Preview;
 using Brivelin.PrilaZo;
-using Brivelin.CyGUI.Design;
 using Brivelin.CyGUI.Sketches;
-using Brivelin.CyGUI.TemplateFiles;
 
 namespace Brivelin.CyGUI.Drawing.CustomHatches
 {

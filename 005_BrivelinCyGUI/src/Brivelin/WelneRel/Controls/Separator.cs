@@ -2,7 +2,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 
-namespace Brivelin.WelneRel.Controls
+namespace Brivelin.CyGUI.Controls
 {
 	/// <summary>
 	/// Control zur optischen Trennung von anderen Controls.

@@ -1,6 +1,6 @@
 using System.Windows.Forms;
 
-namespace Brivelin.WelneRel.Controls.CatalogTreeView
+namespace Brivelin.CyGUI.Controls.CatalogTreeView
 {
     /// <summary>
     /// Tree node for a catalogue category, keeping the database IDs needed to find the category and

@@ -1,6 +1,6 @@
 using System.Windows.Forms;
 
-namespace Brivelin.WelneRel.Controls.CatalogTreeView
+namespace Brivelin.CyGUI.Controls.CatalogTreeView
 {
     /// <summary>
     /// Tree node pointing to an info file; its node type is Presentation.

@@ -1,7 +1,7 @@
 using System;
 using System.Windows.Forms;
 
-namespace Brivelin.WelneRel.Controls.CatalogTreeView
+namespace Brivelin.CyGUI.Controls.CatalogTreeView
 {
     /// <summary>
     /// This class is a subclass of the CatalogTreeNode class and is only used technically to mimick the more visible Producer information

@@ -1,7 +1,7 @@
 using System.Windows.Forms;
 using System.Collections;
 
-namespace Brivelin.WelneRel.Controls.CatalogTreeView
+namespace Brivelin.CyGUI.Controls.CatalogTreeView
 {
     /// <summary>
     /// Quick class designed to compare two CatalogTreeNodes

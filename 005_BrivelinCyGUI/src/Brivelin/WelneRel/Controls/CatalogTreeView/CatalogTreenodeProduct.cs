@@ -1,6 +1,6 @@
 using System.Windows.Forms;
 
-namespace Brivelin.WelneRel.Controls.CatalogTreeView
+namespace Brivelin.CyGUI.Controls.CatalogTreeView
 {
     /// <summary>
     /// Product node whose Product name is stored as the base PreviewDescription, so renaming it

@@ -10,7 +10,7 @@ using System.Reflection;
 using Infragistics.Win.UltraWinTabControl;
 using Infragistics.Win;
 
-namespace Brivelin.WelneRel.Controls.ColorSelection
+namespace Brivelin.CyGUI.Controls.ColorSelection
 {
 	#region WelneRelColorListBox
 	/// <summary>
@@ -652,11 +652,11 @@ namespace Brivelin.WelneRel.Controls.ColorSelection
 
 			this.panel1 = new System.Windows.Forms.Panel();
 			this.ultraTabPageControl1 = new Infragistics.Win.UltraWinTabControl.UltraTabPageControl();
-			this.kownColorsListBox = new Brivelin.WelneRel.Controls.ColorSelection.WelneRelKnownColorsListBox();
+			this.kownColorsListBox = new Brivelin.CyGUI.Controls.ColorSelection.WelneRelKnownColorsListBox();
 			this.ultraTabPageControl2 = new Infragistics.Win.UltraWinTabControl.UltraTabPageControl();
-			this.namedColorsListBox = new Brivelin.WelneRel.Controls.ColorSelection.WelneRelNamedColorsListBox();
+			this.namedColorsListBox = new Brivelin.CyGUI.Controls.ColorSelection.WelneRelNamedColorsListBox();
 			this.ultraTabPageControl3 = new Infragistics.Win.UltraWinTabControl.UltraTabPageControl();
-			this.systemColorsListBox = new Brivelin.WelneRel.Controls.ColorSelection.WelneRelSystemColorsListBox();
+			this.systemColorsListBox = new Brivelin.CyGUI.Controls.ColorSelection.WelneRelSystemColorsListBox();
 			this.ultraTabControl2 = new Infragistics.Win.UltraWinTabControl.UltraTabControl();
 			this.ultraTabSharedControlsPage2 = new Infragistics.Win.UltraWinTabControl.UltraTabSharedControlsPage();
 			this.ultraTabPageControl1.SuspendLayout();
@@ -694,7 +694,7 @@ namespace Brivelin.WelneRel.Controls.ColorSelection
 			resources.ApplyResources(this.namedColorsListBox, "namedColorsListBox");
 			this.namedColorsListBox.DrawMode = System.Windows.Forms.DrawMode.OwnerDrawFixed;
 			this.namedColorsListBox.Name = "namedColorsListBox";
-			this.namedColorsListBox.SortOrder = Brivelin.WelneRel.Controls.ColorSelection.ColorSorting.ByName;
+			this.namedColorsListBox.SortOrder = Brivelin.CyGUI.Controls.ColorSelection.ColorSorting.ByName;
 			// 
 			// ultraTabPageControl3
 			// 

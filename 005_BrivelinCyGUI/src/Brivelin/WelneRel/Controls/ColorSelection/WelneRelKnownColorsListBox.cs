@@ -1,4 +1,4 @@
-namespace Brivelin.WelneRel.Controls.ColorSelection
+namespace Brivelin.CyGUI.Controls.ColorSelection
 {
     /// <summary>
 	/// Implement our Known Colors as a ListBox

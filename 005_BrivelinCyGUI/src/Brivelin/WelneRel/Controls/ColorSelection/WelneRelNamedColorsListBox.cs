@@ -1,4 +1,4 @@
-namespace Brivelin.WelneRel.Controls.ColorSelection
+namespace Brivelin.CyGUI.Controls.ColorSelection
 {
     /// <summary>
 	/// Shows the color names in a listbox with their respective colors shown as well

@@ -1,4 +1,4 @@
-namespace Brivelin.WelneRel.Controls.ColorSelection
+namespace Brivelin.CyGUI.Controls.ColorSelection
 {
     /// <summary>
     /// Lists every SystemColors property, in the order reflection returns them.

@@ -5,7 +5,7 @@ using System.Windows.Forms.Design;
 using System.ComponentModel.Design;
 
 
-namespace Brivelin.WelneRel.Controls.Design
+namespace Brivelin.CyGUI.Controls.Design
 {
   /// <summary>
   /// Editor für die Spalten der ControlListView.

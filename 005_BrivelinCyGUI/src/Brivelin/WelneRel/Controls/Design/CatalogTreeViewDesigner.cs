@@ -2,7 +2,7 @@ using System.Collections;
 using System.Windows.Forms;
 using System.Windows.Forms.Design;
 
-namespace Brivelin.WelneRel.Controls.Design
+namespace Brivelin.CyGUI.Controls.Design
 {
   /// <summary>
   /// Designer for CatalogTreeView, which hides the Text property

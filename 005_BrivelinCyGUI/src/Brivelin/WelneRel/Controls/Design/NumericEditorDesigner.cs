@@ -3,7 +3,7 @@ using System.Windows.Forms;
 using System.Windows.Forms.Design;
 using System.Windows.Forms.Design.Behavior;
 
-namespace Brivelin.WelneRel.Controls.Design
+namespace Brivelin.CyGUI.Controls.Design
 {
   /// <summary>
   /// Designer für den UltraNumericEditor.

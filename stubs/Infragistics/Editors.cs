@@ -1,0 +1,132 @@
+// Stand-in for Infragistics.Win.UltraWinEditors (check box, text box, option set, font name box) and the value
+// list items they show: real Windows Forms controls, only the members the callers use.
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace Infragistics.Win
+{
+    public enum GradientStyle { Default, None, Vertical, Horizontal, BackwardDiagonal, ForwardDiagonal, Elliptical, Rectangular, Circular, VerticalBump, HorizontalBump, GlassTop20, GlassTop37, GlassTop50 }
+    public enum GradientAlignment { Default, Element, Client, Form, Container }
+    public enum UIElementButtonStyle { Default, Button, Button3D, Borderless, Flat, Office2003ToolbarButton, Office2003Toolbar, Office2007RibbonButton, PopupBorderless, Popup, ScenicRibbonButton, WindowsXPButton, WindowsVistaButton, Button3DOldStyle, FlatBorderless, PopupSoft, Office2010Button, Office2013Button }
+    public enum DropDownStyle { Default, DropDown, DropDownList }
+
+    /// <summary>One item of an option set or value list: a value with its display text.</summary>
+    public class ValueListItem
+    {
+        public ValueListItem() { }
+        public ValueListItem(object dataValue, string displayText) { DataValue = dataValue; DisplayText = displayText; }
+        public object DataValue { get; set; }
+        public string DisplayText { get; set; }
+        public string ForceApplyResources { get; set; }
+        public override string ToString() { return DisplayText ?? Convert.ToString(DataValue); }
+    }
+}
+
+namespace Infragistics.Win.UltraWinEditors
+{
+    /// <summary>A check box.</summary>
+    public class UltraCheckEditor : CheckBox
+    {
+        public Appearance Appearance { get; set; } = new Appearance();
+        public DefaultableBoolean UseOsThemes { get; set; }
+    }
+
+    /// <summary>A text box; its value is its text.</summary>
+    public class UltraTextEditor : TextBox, System.ComponentModel.ISupportInitialize
+    {
+        public void BeginInit() { }
+        public void EndInit() { }
+        public event EventHandler ValueChanged;
+        public object Value { get { return Text; } set { Text = Convert.ToString(value); } }
+        protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); ValueChanged?.Invoke(this, e); }
+    }
+
+    /// <summary>A combo box of the installed font families; its value is the chosen name.</summary>
+    public class UltraFontNameEditor : ComboBox, System.ComponentModel.ISupportInitialize
+    {
+        public UltraFontNameEditor()
+        {
+            foreach (FontFamily f in FontFamily.Families) Items.Add(f.Name);
+        }
+        public void BeginInit() { }
+        public void EndInit() { }
+        public new DropDownStyle DropDownStyle
+        {
+            get { return base.DropDownStyle == ComboBoxStyle.DropDownList ? Infragistics.Win.DropDownStyle.DropDownList : Infragistics.Win.DropDownStyle.DropDown; }
+            set { base.DropDownStyle = value == Infragistics.Win.DropDownStyle.DropDownList ? ComboBoxStyle.DropDownList : ComboBoxStyle.DropDown; }
+        }
+        public event EventHandler ValueChanged;
+        public object Value { get { return Text; } set { Text = Convert.ToString(value); } }
+        protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); ValueChanged?.Invoke(this, e); }
+    }
+
+    /// <summary>The items of an option set; adding or removing one rebuilds the radio buttons.</summary>
+    public class ValueListItemsCollection : List<ValueListItem>
+    {
+        private readonly UltraOptionSet owner;
+        internal ValueListItemsCollection(UltraOptionSet owner) { this.owner = owner; }
+        public new void Add(ValueListItem item) { base.Add(item); owner.Rebuild(); }
+        public ValueListItem Add(object dataValue, string displayText) { var i = new ValueListItem(dataValue, displayText); Add(i); return i; }
+        public new void AddRange(IEnumerable<ValueListItem> items) { base.AddRange(items); owner.Rebuild(); }
+        public new bool Remove(ValueListItem item) { bool r = base.Remove(item); owner.Rebuild(); return r; }
+    }
+
+    /// <summary>A column of radio buttons, one per item; Value is the data value of the checked one.</summary>
+    public class UltraOptionSet : Panel, System.ComponentModel.ISupportInitialize
+    {
+        private readonly List<RadioButton> buttons = new List<RadioButton>();
+        private object value;
+        public UltraOptionSet() { Items = new ValueListItemsCollection(this); }
+        public void BeginInit() { }
+        public void EndInit() { Rebuild(); }
+        public ValueListItemsCollection Items { get; }
+        public int ItemSpacingHorizontal { get; set; }
+        public int ItemSpacingVertical { get; set; }
+        public int TextIndentation { get; set; }
+        public Color BackColorInternal { get { return BackColor; } set { BackColor = value; } }
+        public new UIElementBorderStyle BorderStyle
+        {
+            get { return base.BorderStyle == System.Windows.Forms.BorderStyle.None ? UIElementBorderStyle.None : UIElementBorderStyle.Solid; }
+            set { base.BorderStyle = value == UIElementBorderStyle.None || value == UIElementBorderStyle.Default ? System.Windows.Forms.BorderStyle.None : System.Windows.Forms.BorderStyle.FixedSingle; }
+        }
+        public event EventHandler ValueChanged;
+
+        public object Value
+        {
+            get { return value; }
+            set
+            {
+                if (Equals(this.value, value)) return;
+                this.value = value;
+                for (int i = 0; i < buttons.Count && i < Items.Count; i++) buttons[i].Checked = Equals(Items[i].DataValue, value);
+                ValueChanged?.Invoke(this, EventArgs.Empty);
+            }
+        }
+
+        public int CheckedIndex
+        {
+            get { return Items.FindIndex(i => Equals(i.DataValue, value)); }
+            set { Value = value >= 0 && value < Items.Count ? Items[value].DataValue : null; }
+        }
+
+        internal void Rebuild()
+        {
+            SuspendLayout();
+            foreach (var b in buttons) { Controls.Remove(b); b.Dispose(); }
+            buttons.Clear();
+            int y = ItemSpacingVertical;
+            foreach (var item in Items)
+            {
+                var rb = new RadioButton { Text = item.ToString(), AutoSize = true, Location = new Point(ItemSpacingHorizontal, y), Checked = Equals(item.DataValue, value) };
+                var it = item;
+                rb.CheckedChanged += (s, e) => { if (((RadioButton)s).Checked) Value = it.DataValue; };
+                buttons.Add(rb);
+                Controls.Add(rb);
+                y += rb.PreferredSize.Height + ItemSpacingVertical;
+            }
+            ResumeLayout();
+        }
+    }
+}

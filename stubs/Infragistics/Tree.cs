@@ -1,0 +1,213 @@
+// Stand-in for Infragistics.Win.UltraWinTree: a Windows Forms tree view whose nodes carry a key, per-node
+// appearances (the node image goes through the tree's image list) and a check-box style; only the members the
+// callers use.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace Infragistics.Win.UltraWinTree
+{
+    public enum NodeStyle { Default, Standard, CheckBox, CheckBoxTriState, OptionButton, Synchronized }
+
+    /// <summary>Appearances of a node or of all nodes of a tree.</summary>
+    public class Override
+    {
+        internal Action Changed;
+        private readonly Appearance node = new Appearance();
+        private readonly Appearance selected = new Appearance();
+        private NodeStyle style;
+        public Appearance NodeAppearance { get { Changed?.Invoke(); return node; } }
+        public Appearance SelectedNodeAppearance { get { Changed?.Invoke(); return selected; } }
+        public NodeStyle NodeStyle { get { return style; } set { style = value; Changed?.Invoke(); } }
+        internal object NodeImage { get { return node.Image; } }
+        internal object SelectedImage { get { return selected.Image; } }
+    }
+
+    /// <summary>A node: key, text, tag, child nodes, check state.</summary>
+    public class UltraTreeNode : TreeNode
+    {
+        private TreeNodesCollection nodes;
+        private Override nodeOverride;
+        public UltraTreeNode() { }
+        public UltraTreeNode(string key) : this(key, key) { }
+        public UltraTreeNode(string key, string text) : base(text) { Key = key; Name = key ?? ""; }
+        public string Key { get; set; }
+        public new TreeNodesCollection Nodes { get { return nodes ?? (nodes = new TreeNodesCollection(base.Nodes)); } }
+        public new UltraTreeNode Parent { get { return base.Parent as UltraTreeNode; } }
+        public UltraTree Control { get { return TreeView as UltraTree; } }
+        public bool HasNodes { get { return base.Nodes.Count > 0; } }
+        public bool Selected
+        {
+            get { return TreeView != null && TreeView.SelectedNode == this; }
+            set { if (value && TreeView != null) TreeView.SelectedNode = this; }
+        }
+        public bool Expanded { get { return IsExpanded; } set { if (value) Expand(); else Collapse(); } }
+        public bool Enabled { get; set; } = true;
+        public CheckState CheckedState { get { return Checked ? CheckState.Checked : CheckState.Unchecked; } set { Checked = value == CheckState.Checked; } }
+        public Override Override
+        {
+            get
+            {
+                if (nodeOverride == null) { nodeOverride = new Override(); nodeOverride.Changed = () => Control?.RequestImages(); }
+                return nodeOverride;
+            }
+        }
+        internal Override OverrideOrNull { get { return nodeOverride; } }
+    }
+
+    /// <summary>The child nodes of a tree or a node, as UltraTreeNode.</summary>
+    public class TreeNodesCollection : IEnumerable
+    {
+        private readonly TreeNodeCollection inner;
+        internal TreeNodesCollection(TreeNodeCollection inner) { this.inner = inner; }
+        public int Count { get { return inner.Count; } }
+        public UltraTreeNode this[int index] { get { return (UltraTreeNode)inner[index]; } }
+        public UltraTreeNode this[string key] { get { foreach (UltraTreeNode n in inner) if (n.Key == key) return n; return null; } }
+        public UltraTreeNode Add(string key, string text) { var n = new UltraTreeNode(key, text); inner.Add(n); return n; }
+        public UltraTreeNode Add(string text) { return Add(null, text); }
+        public void Add(UltraTreeNode node) { inner.Add(node); }
+        public void AddRange(UltraTreeNode[] nodes) { inner.AddRange(nodes); }
+        public void Insert(int index, UltraTreeNode node) { inner.Insert(index, node); }
+        public void Remove(UltraTreeNode node) { inner.Remove(node); }
+        public void RemoveAt(int index) { inner.RemoveAt(index); }
+        public void Clear() { inner.Clear(); }
+        public bool Contains(UltraTreeNode node) { return inner.Contains(node); }
+        public int IndexOf(UltraTreeNode node) { return inner.IndexOf(node); }
+        public IEnumerator GetEnumerator() { return inner.GetEnumerator(); }
+    }
+
+    /// <summary>The selected nodes (one at most here).</summary>
+    public class SelectedNodesCollection : IEnumerable
+    {
+        private readonly List<UltraTreeNode> list = new List<UltraTreeNode>();
+        internal SelectedNodesCollection() { }
+        internal SelectedNodesCollection(UltraTreeNode node) { if (node != null) list.Add(node); }
+        public int Count { get { return list.Count; } }
+        public UltraTreeNode this[int index] { get { return list[index]; } }
+        public void Clear() { list.Clear(); }
+        internal void Set(UltraTreeNode node) { list.Clear(); if (node != null) list.Add(node); }
+        public IEnumerator GetEnumerator() { return list.GetEnumerator(); }
+    }
+
+    public class NodeEventArgs : EventArgs
+    {
+        public NodeEventArgs(UltraTreeNode node) { TreeNode = node; }
+        public UltraTreeNode TreeNode { get; }
+    }
+    public class SelectEventArgs : EventArgs
+    {
+        public SelectEventArgs(SelectedNodesCollection newSelections) { NewSelections = newSelections; }
+        public SelectedNodesCollection NewSelections { get; }
+    }
+    public class BeforeSelectEventArgs : System.ComponentModel.CancelEventArgs
+    {
+        public BeforeSelectEventArgs(SelectedNodesCollection newSelections) { NewSelections = newSelections; }
+        public SelectedNodesCollection NewSelections { get; }
+    }
+    public delegate void AfterNodeChangedEventHandler(object sender, NodeEventArgs e);
+    public delegate void AfterNodeSelectEventHandler(object sender, SelectEventArgs e);
+    public delegate void BeforeNodeSelectEventHandler(object sender, BeforeSelectEventArgs e);
+
+    /// <summary>A tree view. Node images are those of the node's appearances, else the tree's.</summary>
+    public class UltraTree : TreeView, System.ComponentModel.ISupportInitialize
+    {
+        private TreeNodesCollection nodes;
+        private readonly Override treeOverride = new Override();
+        private readonly SelectedNodesCollection selected = new SelectedNodesCollection();
+        private readonly ImageList images = new ImageList();
+        private readonly Dictionary<Image, string> imageKeys = new Dictionary<Image, string>();
+        private bool imagesPending;
+
+        public UltraTree() { treeOverride.Changed = RequestImages; CheckBoxes = false; }
+        public void BeginInit() { }
+        public void EndInit() { RequestImages(); }
+        public new TreeNodesCollection Nodes { get { return nodes ?? (nodes = new TreeNodesCollection(base.Nodes)); } }
+        public Override Override { get { return treeOverride; } }
+        public UltraTreeNode ActiveNode { get { return SelectedNode as UltraTreeNode; } set { SelectedNode = value; } }
+        public SelectedNodesCollection SelectedNodes { get { selected.Set(SelectedNode as UltraTreeNode); return selected; } }
+        public new event AfterNodeChangedEventHandler AfterCheck;
+        public new event AfterNodeChangedEventHandler AfterExpand;
+        public new event AfterNodeChangedEventHandler AfterCollapse;
+        public new event AfterNodeSelectEventHandler AfterSelect;
+        public new event BeforeNodeSelectEventHandler BeforeSelect;
+
+        public UltraTreeNode GetNodeFromPoint(Point point) { return GetNodeAt(point) as UltraTreeNode; }
+        public UltraTreeNode GetNodeFromPoint(int x, int y) { return GetNodeAt(x, y) as UltraTreeNode; }
+        public UltraTreeNode GetNodeByKey(string key) { return Find(base.Nodes, key); }
+        private static UltraTreeNode Find(TreeNodeCollection list, string key)
+        {
+            foreach (TreeNode t in list)
+            {
+                if (t is UltraTreeNode u && u.Key == key) return u;
+                var f = Find(t.Nodes, key);
+                if (f != null) return f;
+            }
+            return null;
+        }
+
+        protected override void OnBeforeSelect(TreeViewCancelEventArgs e)
+        {
+            base.OnBeforeSelect(e);
+            var be = new BeforeSelectEventArgs(new SelectedNodesCollection(e.Node as UltraTreeNode));
+            BeforeSelect?.Invoke(this, be);
+            if (be.Cancel || (e.Node is UltraTreeNode n && !n.Enabled)) e.Cancel = true;
+        }
+        protected override void OnAfterSelect(TreeViewEventArgs e)
+        {
+            base.OnAfterSelect(e);
+            AfterSelect?.Invoke(this, new SelectEventArgs(new SelectedNodesCollection(e.Node as UltraTreeNode)));
+            RequestImages();
+        }
+        protected override void OnAfterCheck(TreeViewEventArgs e) { base.OnAfterCheck(e); AfterCheck?.Invoke(this, new NodeEventArgs(e.Node as UltraTreeNode)); }
+        protected override void OnAfterExpand(TreeViewEventArgs e) { base.OnAfterExpand(e); AfterExpand?.Invoke(this, new NodeEventArgs(e.Node as UltraTreeNode)); RequestImages(); }
+        protected override void OnAfterCollapse(TreeViewEventArgs e) { base.OnAfterCollapse(e); AfterCollapse?.Invoke(this, new NodeEventArgs(e.Node as UltraTreeNode)); RequestImages(); }
+        protected override void OnHandleCreated(EventArgs e) { base.OnHandleCreated(e); ApplyImages(); }
+
+        internal void RequestImages()
+        {
+            if (imagesPending || !IsHandleCreated) return;
+            imagesPending = true;
+            BeginInvoke((MethodInvoker)ApplyImages);
+        }
+
+        /// <summary>Puts each node's image (own appearance first, then the tree's) into the image list;
+        /// nodes of check-box style show a check box.</summary>
+        private void ApplyImages()
+        {
+            imagesPending = false;
+            bool anyCheck = false;
+            Walk(base.Nodes, ref anyCheck);
+            if (anyCheck != CheckBoxes) CheckBoxes = anyCheck;
+            if (images.Images.Count > 0 && ImageList != images) ImageList = images;
+        }
+
+        private void Walk(TreeNodeCollection list, ref bool anyCheck)
+        {
+            foreach (TreeNode t in list)
+            {
+                var u = t as UltraTreeNode;
+                var o = u?.OverrideOrNull;
+                if (o != null && o.NodeStyle == NodeStyle.CheckBox) anyCheck = true;
+                var img = (o?.NodeImage ?? treeOverride.NodeImage) as Image;
+                var sel = (o?.SelectedImage ?? treeOverride.SelectedImage) as Image ?? img;
+                t.ImageKey = KeyOf(img);
+                t.SelectedImageKey = KeyOf(sel);
+                Walk(t.Nodes, ref anyCheck);
+            }
+        }
+
+        private string KeyOf(Image img)
+        {
+            if (img == null) return "";
+            if (!imageKeys.TryGetValue(img, out var key))
+            {
+                key = "i" + imageKeys.Count;
+                imageKeys[img] = key;
+                images.Images.Add(key, img);
+            }
+            return key;
+        }
+    }
+}
