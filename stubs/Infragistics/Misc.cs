@@ -52,6 +52,14 @@ namespace Infragistics.Win.UltraWinEditors
             set { base.BorderStyle = value == UIElementBorderStyle.None || value == UIElementBorderStyle.Default ? System.Windows.Forms.BorderStyle.None : System.Windows.Forms.BorderStyle.FixedSingle; }
         }
         public Color BorderShadowColor { get; set; }
+        public Color ImageTransparentColor { get; set; }
+        public DefaultableBoolean UseOsThemes { get; set; }
+        private Appearance appearance = new Appearance();
+        public Appearance Appearance
+        {
+            get { return appearance; }
+            set { appearance = value ?? new Appearance(); if (appearance.Image is System.Drawing.Image img) base.Image = img; }
+        }
         public Color BackColorInternal { get { return BackColor; } set { BackColor = value; } }
         private ScaleImage scale = ScaleImage.OnlyWhenNeeded;
         public ScaleImage ScaleImage

@@ -28,6 +28,10 @@ namespace Infragistics.Win
         public object Image { get; set; }
         public HAlign TextHAlign { get; set; }
         public VAlign TextVAlign { get; set; }
+        public HAlign ImageHAlign { get; set; }
+        public VAlign ImageVAlign { get; set; }
+        public GradientStyle BackGradientStyle { get; set; }
+        public GradientAlignment BackGradientAlignment { get; set; }
         public FontData FontData { get; } = new FontData();
         public AppearanceOptions Options { get; } = new AppearanceOptions();
 

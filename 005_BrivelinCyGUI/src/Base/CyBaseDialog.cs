@@ -428,6 +428,8 @@ namespace Brivelin.CyGUI.Base
 			System.EventArgs e
 			)
 		{
+			SetupDialog();
+			UpdateDialogSize();
 		}
 
 		/// <summary>
@@ -536,6 +538,21 @@ namespace Brivelin.CyGUI.Base
 		{
 			// Do nothing here.
 		}
+
+		/// <summary>
+		/// Layout and state steps of the derived dialogs; the base has nothing to do.
+		/// </summary>
+		internal virtual void SetupDialog() { }
+		internal virtual void UpdateDialogSize() { }
+		internal virtual void EnlargeDialogHeight() { }
+		internal virtual void AdjustDialogSize() { }
+		internal virtual void AdjustPageContainerSize() { }
+		internal virtual void ActivateInitialControl() { }
+		internal virtual void ActivateInitialFocusedControl() { }
+		internal virtual void UpdateUIState(CyDialogUpdateEventArgs e) { }
+		internal virtual void SetPageSelectionChanged(CyDialogUpdateEventArgs e) { }
+		internal virtual void UpdateDialogStatus() { }
+		internal virtual void UpdateButtonStates() { }
 
 		/// <summary>
 		/// Center to super-class.

@@ -6,6 +6,7 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Drawing.Design;
 using System.Resources;
+using Brivelin.CyGUI.Base.Design;
 
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;

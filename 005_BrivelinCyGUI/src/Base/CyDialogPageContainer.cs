@@ -216,6 +216,19 @@ namespace Brivelin.CyGUI.Base
 		}
 
 		/// <summary>
+		/// Page bookkeeping and layout steps of the derived containers (list, tree); the base has
+		/// nothing to do.
+		/// </summary>
+		internal virtual void RegisterPage(CyPageNode parentNode, CyPageNode pageNode) { }
+		internal virtual void UnregisterPage(CyPageNode pageNode) { }
+		internal virtual void InternalAddChild(CyPageNode thisNode, CyPageNode pageNode) { }
+		internal virtual void InternalRemoveChild(CyPageNode pageNode) { }
+		internal virtual void ShowFirstPage() { }
+		internal virtual void CalculateDialogExtent() { }
+		internal virtual void AdjustLayout() { }
+		internal virtual void ResizeLayout() { }
+
+		/// <summary>
 		/// Follows the tab order from the active control to its last control (front true) or its
 		/// first (front false). With no active control it returns null.
 		/// </summary>

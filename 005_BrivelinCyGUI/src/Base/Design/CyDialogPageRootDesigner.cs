@@ -11,11 +11,11 @@ namespace Brivelin.CyGUI.Base.Design
 	/// Root designer for a page opened as its own document; once loading is done it offers the
 	/// page's class in the toolbox.
 	/// </summary>
-	class DialogPageDocumentDesigner : System.Windows.Forms.Design.DocumentDesigner
+	class CyDialogPageRootDesigner : System.Windows.Forms.Design.DocumentDesigner
 	{
     IDesignerHost host;
 
-		public DialogPageDocumentDesigner():base() {	}
+		public CyDialogPageRootDesigner():base() {	}
 
 
 		void OnLoadComplete(object sender, EventArgs e)
