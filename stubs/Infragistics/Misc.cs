@@ -14,7 +14,10 @@ namespace Infragistics.Win.Misc
         public void EndInit() { }
         public GroupBoxHeaderPosition HeaderPosition { get; set; }
         public GroupBoxViewStyle ViewStyle { get; set; }
-        public UIElementBorderStyle BorderStyle { get; set; }
+        public GroupBoxBorderStyle BorderStyle { get; set; }
+        public Appearance Appearance { get; set; } = new Appearance();
+        public bool SupportThemes { get; set; }
+        public DefaultableBoolean UseOsThemes { get; set; }
         public Appearance ContentAreaAppearance { get; set; } = new Appearance();
         public Appearance HeaderAppearance { get; set; } = new Appearance();
     }
@@ -49,6 +52,14 @@ namespace Infragistics.Win.UltraWinEditors
             set { base.BorderStyle = value == UIElementBorderStyle.None || value == UIElementBorderStyle.Default ? System.Windows.Forms.BorderStyle.None : System.Windows.Forms.BorderStyle.FixedSingle; }
         }
         public Color BorderShadowColor { get; set; }
+        public Color ImageTransparentColor { get; set; }
+        public DefaultableBoolean UseOsThemes { get; set; }
+        private Appearance appearance = new Appearance();
+        public Appearance Appearance
+        {
+            get { return appearance; }
+            set { appearance = value ?? new Appearance(); if (appearance.Image is System.Drawing.Image img) base.Image = img; }
+        }
         public Color BackColorInternal { get { return BackColor; } set { BackColor = value; } }
         private ScaleImage scale = ScaleImage.OnlyWhenNeeded;
         public ScaleImage ScaleImage
