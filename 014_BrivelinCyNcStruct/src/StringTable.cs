@@ -25,8 +25,9 @@ namespace Brivelin.CyNcStruct
             byte[] nameBytes = Convert.FromBase64String(resourceName);
             resourceName = Encoding.UTF8.GetString(nameBytes, 0, nameBytes.Length);
             Stream stream = Assembly.GetExecutingAssembly().GetManifestResourceStream(resourceName);
-            // The seed passed in is not used by the decoder.
-            data = ResourceDecoder.Read(97L, stream);
+            // The seed passed in is not used by the decoder. The blob is not in the sources: with no
+            // stream there is nothing to decode.
+            if (stream != null) data = ResourceDecoder.Read(97L, stream);
         }
 
         /// <summary>
@@ -36,6 +37,7 @@ namespace Brivelin.CyNcStruct
         /// <returns>Die Zeichenkette.</returns>
         internal static string Get(int offset)
         {
+            if (data == null) return "#" + offset;
             int length = 0;
             // Length prefix, high bit clear: one byte with a length from 0 to 127. For example,
             // 0x0A means 10 bytes.
