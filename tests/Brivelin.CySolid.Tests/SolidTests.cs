@@ -22,9 +22,9 @@ namespace Brivelin.CySolid.Tests
         {
             Solid box = Solid.CreateBox(new Vector3(1, 2, 3));
             Assert.Equal(6, box.FacesPolys().Count);
-            AssertBounds(box, -1, -2, -3, 1, 2, 3);
-            Assert.Equal(48, box.Volume(), 6);
-            Assert.Equal(88, box.Area(), 6);
+            AssertBounds(box, 0, 0, 0, 1, 2, 3);
+            Assert.Equal(6, box.Volume(), 6);
+            Assert.Equal(22, box.Area(), 6);
             Assert.True(box.IsPrimitve);
         }
 
@@ -33,10 +33,10 @@ namespace Brivelin.CySolid.Tests
         {
             Solid box = Solid.CreateBox(new Vector3(1, 1, 1));
             box.Translate(5, 0, 0);
-            AssertBounds(box, 4, -1, -1, 6, 1, 1);
+            AssertBounds(box, 5, 0, 0, 6, 1, 1);
             Solid moved = box.Transformed(Matrix4.Translation(0, 0, 2));
-            AssertBounds(moved, 4, -1, 1, 6, 1, 3);
-            AssertBounds(box, 4, -1, -1, 6, 1, 1);
+            AssertBounds(moved, 5, 0, 2, 6, 1, 3);
+            AssertBounds(box, 5, 0, 0, 6, 1, 1);
         }
 
         [Fact]
@@ -51,7 +51,7 @@ namespace Brivelin.CySolid.Tests
             var copy = (Solid)formatter.Deserialize(stream);
             Assert.Equal(6, copy.FacesPolys().Count);
             Assert.Equal(box.Volume(), copy.Volume(), 6);
-            AssertBounds(copy, 0, -1, -2, 2, 3, 4);
+            AssertBounds(copy, 1, 1, 1, 2, 3, 4);
         }
 
         [Fact]
@@ -66,20 +66,20 @@ namespace Brivelin.CySolid.Tests
         [Fact]
         public void SplitKeepsAboveOnThePlaneNormalSide()
         {
-            Solid box = Solid.CreateBox(new Vector3(1, 1, 1));
+            Solid box = Solid.CreateBox(new Vector3(2, 2, 2));
             var plane = new Plane(Vector3.unitZ, 0.5);
             Solid above = new Solid(), below = new Solid();
             box.Split(plane, above, below, 3);
-            Assert.Equal(2, above.Volume(), 6);
-            Assert.Equal(6, below.Volume(), 6);
-            AssertBounds(above, -1, -1, 0.5, 1, 1, 1);
+            Assert.Equal(6, above.Volume(), 6);
+            Assert.Equal(2, below.Volume(), 6);
+            AssertBounds(above, 0, 0, 0.5, 2, 2, 2);
             Assert.Equal(0.5, plane.D);
         }
 
         [Fact]
         public void UnionSplittFusesTouchingSolidsOnly()
         {
-            Solid a = Solid.CreateBox(new Vector3(1, 1, 1));
+            Solid a = Solid.CreateBox(new Vector3(2, 2, 2));
             Solid touching = a.Translated(2, 0, 0);
             Solid apart = a.Translated(5, 0, 0);
             var fused = Solid.UnionSplitt(a, touching);

@@ -7,11 +7,12 @@ namespace SolidCoreKernel
 {
 	internal static class Primitives
 	{
-		/// <summary>Box centred on the origin with half diagonal (hx, hy, hz).</summary>
-		public static List<KFace> Box( double hx, double hy, double hz, int topSf, int bottomSf, int lateralSf )
+		/// <summary>Box from the origin to its diagonal (dx, dy, dz): the callers pass the full size and
+		/// centre it themselves with a translation.</summary>
+		public static List<KFace> Box( double dx, double dy, double dz, int topSf, int bottomSf, int lateralSf )
 		{
-			var bottom = new List<V3> { new V3( -hx, -hy, -hz ), new V3( hx, -hy, -hz ), new V3( hx, hy, -hz ), new V3( -hx, hy, -hz ) };
-			return Sweep( new List<List<V3>> { bottom }, new V3( 0, 0, 2 * hz ), topSf, bottomSf, lateralSf );
+			var bottom = new List<V3> { new V3( 0, 0, 0 ), new V3( dx, 0, 0 ), new V3( dx, dy, 0 ), new V3( 0, dy, 0 ) };
+			return Sweep( new List<List<V3>> { bottom }, new V3( 0, 0, dz ), topSf, bottomSf, lateralSf );
 		}
 
 		/// <summary>Frustum (cylinder when both radii are equal) on the Z axis from z = 0 to z = height.</summary>
