@@ -6,7 +6,6 @@ using System.Security;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.IO;
 using Brivelin.CyGUI;
-using Brivelin.CyGUI.BGroup;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;

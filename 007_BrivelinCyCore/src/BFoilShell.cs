@@ -3,7 +3,6 @@ using System.Runtime.Serialization;
 using System.Windows.Forms;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI;
-using Brivelin.CyGUI.BProfiling;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
 using Brivelin.CyMath;

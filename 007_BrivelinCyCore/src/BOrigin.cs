@@ -6,7 +6,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CySolid;
-using Brivelin.CySolid.Public;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyCore.V2D;
 using Brivelin.PrilaZo;

@@ -2,7 +2,6 @@ using System;
 using System.Runtime.Serialization;
 
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.Base.Collections;
 using Brivelin.CyGUI.Base;
 using Brivelin.MeltaBex.Public;
 

@@ -11,17 +11,13 @@ using System.Windows.Forms;
 
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.IO;
-using Brivelin.PrilaZo.Runtime;
 using Brivelin.PrilaZo.Configuration;
 
 using Brivelin.CyMath;
 using Brivelin.MeltaBex;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Util;
-using Brivelin.CyCore.DataTypes;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Properties;
 using Brivelin.CyCore.Printing;
 using Brivelin.CyCore.Serialization;
 using Brivelin.CyCore.PlugIn;

@@ -5,9 +5,6 @@ using Brivelin.CyGUI.Drawing;
 using Brivelin.MeltaBex.Public;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath.Collections;
-using Brivelin.CyMath.Arith;
-using Brivelin.CyCore.Schematic;
-using Brivelin.CyCore.Properties;
 using Brivelin.CyCore.Serialization;
 using Brivelin.CyCore.Collections;
 

@@ -2,9 +2,7 @@ using System;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.PrilaZo;
-using Brivelin.CyCore.Properties;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Schematic;
 
 namespace Brivelin.CyCore
 {

@@ -2,7 +2,6 @@ using System;
 using Brivelin.CyMath;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex.Public;
-using Brivelin.CyCore.Properties;
 
 namespace Brivelin.CyCore
 {

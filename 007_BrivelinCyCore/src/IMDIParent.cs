@@ -5,8 +5,6 @@ using System.Windows.Forms;
 using Infragistics.Win.UltraWinToolbars;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Design;
-using Brivelin.CyGUI.Toolbars;
 using Brivelin.CyCore.PlugIn;
 using Brivelin.CyCore.Printing;
 using Brivelin.CyCore.Settings;

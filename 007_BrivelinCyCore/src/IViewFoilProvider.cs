@@ -1,4 +1,3 @@
-using Brivelin.CyCore.Properties;
 
 namespace Brivelin.CyCore
 {

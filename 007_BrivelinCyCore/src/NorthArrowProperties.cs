@@ -5,7 +5,6 @@ using Brivelin.CyGUI;
 using Brivelin.CyMath;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
-using Brivelin.CyCore.Serializing;
 using Brivelin.PrilaZo.Configuration;
 
 namespace Brivelin.CyCore

@@ -7,7 +7,6 @@ using Brivelin.CyGUI.Controls;
 using Brivelin.CyMath;
 using Brivelin.MeltaBex;
 using Brivelin.PrilaZo;
-using com.l1cv2;
 
 namespace Brivelin.CyCore
 {

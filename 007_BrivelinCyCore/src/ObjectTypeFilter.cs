@@ -1,8 +1,5 @@
 using System;
-using Brivelin.Plugin;
-using Brivelin.CyCore.Serializing;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Geo2D;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Controls;

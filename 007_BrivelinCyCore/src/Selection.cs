@@ -1,6 +1,5 @@
 using System;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Serializing;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyGUI.Controls;
 using Brivelin.CyGUI.Base;

@@ -1,5 +1,4 @@
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Serializing;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;

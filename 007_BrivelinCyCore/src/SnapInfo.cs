@@ -1,7 +1,4 @@
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Geo2D;
-using Brivelin.CyCore.Geo3D;
-using Brivelin.CyCore.Serializing;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;

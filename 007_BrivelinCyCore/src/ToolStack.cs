@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using System.Drawing;
 using Brivelin.PrilaZo;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Commands;
 using Brivelin.CyCore.Tools;
 
 namespace Brivelin.CyCore

@@ -3,13 +3,9 @@ using System.Drawing;
 
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.ExtSrh;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Graphics3D;
-using Brivelin.CyCore.Material;
-using Brivelin.CyCore.Annot;
-using Brivelin.CyCore.Fil;
 using Brivelin.CyCore.Settings;
 using Brivelin.CyMath;
 using Brivelin.MeltaBex;

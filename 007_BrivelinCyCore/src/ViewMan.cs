@@ -1,6 +1,5 @@
 using System;
 using System.Runtime.Serialization;
-using Brivelin.CyCore.Attributes;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyMath;
 using Brivelin.PrilaZo;

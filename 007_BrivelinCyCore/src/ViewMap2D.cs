@@ -17,7 +17,6 @@ using Brivelin.PrilaZo.IO;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Base.ComponentModel;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Printing;

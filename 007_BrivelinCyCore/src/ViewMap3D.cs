@@ -21,7 +21,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.IO;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Data;
 
 namespace Brivelin.CyCore
 {

@@ -3,7 +3,6 @@ using System.Runtime.Serialization;
 using System.Windows.Forms;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.ExtForm;
 using Brivelin.CyMath;
 using Brivelin.PrilaZo;
 

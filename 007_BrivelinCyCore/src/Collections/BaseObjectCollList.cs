@@ -1,6 +1,5 @@
 using System;
 using System.Collections;
-using NineRays.Utils;
 using NineRays.Obfuscator;
 
 namespace Brivelin.CyCore.Collections

@@ -1,7 +1,6 @@
 using System.Windows.Forms;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.IO;
-using Brivelin.CyGUI.Collections;
 
 namespace Brivelin.CyCore.Collections
 {

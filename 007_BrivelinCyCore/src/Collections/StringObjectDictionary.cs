@@ -1,7 +1,5 @@
 using System;
 using NineRays.Obfuscator;
-using Brivelin.CyCore.Common;
-using Brivelin.CyCore.Reference;
 
 namespace Brivelin.CyCore.Collections
 {

@@ -1,6 +1,5 @@
 using System;
 using System.Collections;
-using Brivelin.CyCore.Core;
 
 namespace Brivelin.CyCore.Collections
 {
@@ -30,7 +29,7 @@ namespace Brivelin.CyCore.Collections
             public const Int32 aov = 16;
 
             [NineRays.Obfuscator.NotObfuscateAttribute]
-            public Brivelin.CyCore.Core.IView[] Items;
+            public Brivelin.CyCore.IView[] Items;
             /// <summary>
             /// Number of used slots. Items[0..Count) are the elements, and the slots beyond Count
             /// are kept null so removed elements are not held alive.
@@ -102,12 +101,12 @@ namespace Brivelin.CyCore.Collections
                 // is fine only because Count is 0 whenever the public callers reach this branch.
                 if (value == 0)
                 {
-                    Items = new Brivelin.CyCore.Core.IView[16];
+                    Items = new Brivelin.CyCore.IView[16];
                 }
                 else
                 {
                     var
-                    tempItems = new Brivelin.CyCore.Core.IView[value];
+                    tempItems = new Brivelin.CyCore.IView[value];
                     // Only the used prefix is copied. Callers must guarantee value >= Count, or
                     // the copy throws.
                     Array.Copy(Items, tempItems, Count);
@@ -139,7 +138,7 @@ namespace Brivelin.CyCore.Collections
                 _count = data.Count;
                 _index = -1;
             }
-            public Brivelin.CyCore.Core.IView Current
+            public Brivelin.CyCore.IView Current
             {
                 get
                 {
@@ -225,7 +224,7 @@ namespace Brivelin.CyCore.Collections
                     throw new NotSupportedException(A.UA.L(128346));
                 }
             }
-            public override Brivelin.CyCore.Core.IView this[Int32 index]
+            public override Brivelin.CyCore.IView this[Int32 index]
             {
                 get
                 {
@@ -236,7 +235,7 @@ namespace Brivelin.CyCore.Collections
                     throw new NotSupportedException(A.UA.L(128346));
                 }
             }
-            public override Int32 Add(Brivelin.CyCore.Core.IView value)
+            public override Int32 Add(Brivelin.CyCore.IView value)
             {
                 throw new NotSupportedException(A.UA.L(128346));
             }
@@ -244,7 +243,7 @@ namespace Brivelin.CyCore.Collections
             {
                 throw new NotSupportedException(A.UA.L(128346));
             }
-            public override void AddRange(Brivelin.CyCore.Core.IView[] array)
+            public override void AddRange(Brivelin.CyCore.IView[] array)
             {
                 throw new NotSupportedException(A.UA.L(128346));
             }
@@ -260,7 +259,7 @@ namespace Brivelin.CyCore.Collections
             {
                 return new RA(((ViewCollList)base.Clone())._data);
             }
-            public override void Insert(Int32 index, Brivelin.CyCore.Core.IView value)
+            public override void Insert(Int32 index, Brivelin.CyCore.IView value)
             {
                 throw new NotSupportedException(A.UA.L(128346));
             }
@@ -319,7 +318,7 @@ namespace Brivelin.CyCore.Collections
         public ViewCollList()
             : this(new Data())
         {
-            _data.Items = new Brivelin.CyCore.Core.IView[Data.aov];
+            _data.Items = new Brivelin.CyCore.IView[Data.aov];
         }
         /// <summary>
         /// Initializes a new instance that is empty and has the specified initial capacity.
@@ -334,7 +333,7 @@ namespace Brivelin.CyCore.Collections
             }
             // A capacity of 0 is allowed and gives an empty array. The first Add then grows it to
             // 16.
-            _data.Items = new Brivelin.CyCore.Core.IView[capacity];
+            _data.Items = new Brivelin.CyCore.IView[capacity];
         }
         /// <summary>
         /// Initializes a new instance that contains the elements of the specified collection.
@@ -349,7 +348,7 @@ namespace Brivelin.CyCore.Collections
             }
             // Sizes the buffer exactly, so copying a list of 0 elements leaves a zero-length
             // buffer.
-            _data.Items = new Brivelin.CyCore.Core.IView[collection.Count];
+            _data.Items = new Brivelin.CyCore.IView[collection.Count];
             // Reads the source's raw Items together with its Count, so only its live elements are
             // copied. The source's IsUnique setting is not carried over.
             AddRange(collection._data.Items, collection.Count);
@@ -359,7 +358,7 @@ namespace Brivelin.CyCore.Collections
         /// </summary>
         /// <param name="array">A <see cref="IView"/> instance to wrap.</param>
         /// <exception cref="System.ArgumentNullException">parameter <i>array</i> is <b>null</b>.</exception>
-        public ViewCollList(Brivelin.CyCore.Core.IView[] array) : this(new Data())
+        public ViewCollList(Brivelin.CyCore.IView[] array) : this(new Data())
         {
             if (array == null)
             {
@@ -367,7 +366,7 @@ namespace Brivelin.CyCore.Collections
             }
             // The array's elements are copied, not wrapped, so later changes to the caller's array
             // do not affect this list.
-            _data.Items = new Brivelin.CyCore.Core.IView[array.Length];
+            _data.Items = new Brivelin.CyCore.IView[array.Length];
             AddRange(array, array.Length);
         }
 
@@ -506,7 +505,7 @@ namespace Brivelin.CyCore.Collections
         /// <exception cref="System.ArgumentOutOfRangeException">
         ///  parameter <i>index</i> is less than zero or not less than <see cref="Count"/>.
         /// </exception>
-        public virtual Brivelin.CyCore.Core.IView this[Int32 index]
+        public virtual Brivelin.CyCore.IView this[Int32 index]
         {
             get
             {
@@ -549,7 +548,7 @@ namespace Brivelin.CyCore.Collections
             {
                 // The cast throws InvalidCastException for a non-IView value. Null passes the
                 // cast.
-                this[index] = (Brivelin.CyCore.Core.IView)value;
+                this[index] = (Brivelin.CyCore.IView)value;
             }
         }
         /// <summary>
@@ -579,7 +578,7 @@ namespace Brivelin.CyCore.Collections
         /// <param name="value">The <see cref="IView"/> to be added to the end of the <see cref="Array"/>.</param>
         /// <returns>The <see cref="Array"/> index at which the <paramref name="value"/> has been added.</returns>
         /// <seealso cref="System.Collections.IList.Add(object)"/>
-        public virtual Int32 Add(Brivelin.CyCore.Core.IView value)
+        public virtual Int32 Add(Brivelin.CyCore.IView value)
         {
             if (_data.IsUnique)
             {
@@ -599,7 +598,7 @@ namespace Brivelin.CyCore.Collections
         }
         Int32 IList.Add(Object value)
         {
-            return Add((Brivelin.CyCore.Core.IView)value);
+            return Add((Brivelin.CyCore.IView)value);
         }
         /// <summary>
         /// Adds the specified collection to the end of the <see cref="Array"/>.
@@ -619,7 +618,7 @@ namespace Brivelin.CyCore.Collections
         /// <param name="array">
         /// An <see cref="IView"/> whose elements are to be added to the end of the <see cref="Array"/>.
         /// </param>
-        public virtual void AddRange(Brivelin.CyCore.Core.IView[] array)
+        public virtual void AddRange(Brivelin.CyCore.IView[] array)
         {
             if (array == null)
             {
@@ -637,7 +636,7 @@ namespace Brivelin.CyCore.Collections
         /// otherwise, a negative number that is the bitwise complement of the index of the next element that is larger than or equal to <paramref name="value"/>,
         /// or the bitwise complement of <see cref="Count"/>, if there is no larger element.
         /// </returns>
-        public Int32 BinarySearch(Brivelin.CyCore.Core.IView value, IComparer comparer)
+        public Int32 BinarySearch(Brivelin.CyCore.IView value, IComparer comparer)
         {
             // The whole-list overload checks no range itself. The caller must have sorted the list
             // with a compatible comparer, or the result is undefined.
@@ -661,7 +660,7 @@ namespace Brivelin.CyCore.Collections
         /// <exception cref="System.ArgumentException">
         /// parameter <i>index</i> and <i>count</i> do not denote a valid range <paramref name="value"/> in the <see cref="Array"/>.
         /// </exception>
-        public Int32 BinarySearch(Int32 index, Int32 count, Brivelin.CyCore.Core.IView value, IComparer comparer)
+        public Int32 BinarySearch(Int32 index, Int32 count, Brivelin.CyCore.IView value, IComparer comparer)
         {
             if (index < 0)
             {
@@ -722,13 +721,13 @@ namespace Brivelin.CyCore.Collections
         /// <b>true</b> if <paramref name="value"/> is found in the <see cref="Array"/>;
         /// false otherwise.
         /// </returns>
-        public Boolean Contains(Brivelin.CyCore.Core.IView value)
+        public Boolean Contains(Brivelin.CyCore.IView value)
         {
             return IndexOf(value) >= 0;
         }
         Boolean IList.Contains(Object value)
         {
-            return Contains((Brivelin.CyCore.Core.IView)value);
+            return Contains((Brivelin.CyCore.IView)value);
         }
         /// <summary>
         /// Determines whether an element with the specified <see cref="Guid"/> is in the <see cref="Array"/>.
@@ -749,7 +748,7 @@ namespace Brivelin.CyCore.Collections
         /// The one-dimensional <see cref="System.Array"/> that is the destination of the elements copied from <see cref="Array"/>.
         /// </param>
         /// <seealso cref="System.Collections.ICollection.CopyTo(Array, Int32)"/>
-        public void CopyTo(Brivelin.CyCore.Core.IView[] array)
+        public void CopyTo(Brivelin.CyCore.IView[] array)
         {
             CopyTo(array, 0);
         }
@@ -761,7 +760,7 @@ namespace Brivelin.CyCore.Collections
         /// The one-dimensional <see cref="System.Array"/> that is the destination of the elements copied from <see cref="Array"/>.
         /// </param>
         /// <param name="arrayIndex">The zero-based index in <paramref name="array"/> at which copying begins.</param>
-        public void CopyTo(Brivelin.CyCore.Core.IView[] array, Int32 arrayIndex)
+        public void CopyTo(Brivelin.CyCore.IView[] array, Int32 arrayIndex)
         {
             ((ICollection)this).CopyTo(array, arrayIndex);
         }
@@ -805,7 +804,7 @@ namespace Brivelin.CyCore.Collections
         /// The zero-based index of the first occurrence of <paramref name="value"/> within the entire <see cref="Array"/>,
         /// if found; otherwise, –1.
         /// </returns>
-        public Int32 IndexOf(Brivelin.CyCore.Core.IView value)
+        public Int32 IndexOf(Brivelin.CyCore.IView value)
         {
             Int32 count = _data.Count;
             var items = _data.Items;
@@ -834,7 +833,7 @@ namespace Brivelin.CyCore.Collections
         }
         Int32 IList.IndexOf(Object value)
         {
-            return IndexOf((Brivelin.CyCore.Core.IView)value);
+            return IndexOf((Brivelin.CyCore.IView)value);
         }
         /// <summary>
         /// Searches for the specified <see cref="Guid"/> and returns the zero-based index of the first occurrence within the entire <see cref="Array"/>.
@@ -869,7 +868,7 @@ namespace Brivelin.CyCore.Collections
         /// </summary>
         /// <param name="index">The zero-based index at which <paramref name="value"/> should be inserted.</param>
         /// <param name="value">The <see cref="IView"/> to insert. The value can be <b>null</b>.</param>
-        public virtual void Insert(Int32 index, Brivelin.CyCore.Core.IView value)
+        public virtual void Insert(Int32 index, Brivelin.CyCore.IView value)
         {
             Int32 count = _data.Count;
             if (index < 0)
@@ -902,7 +901,7 @@ namespace Brivelin.CyCore.Collections
         }
         void IList.Insert(Int32 index, Object value)
         {
-            Insert(index, (Brivelin.CyCore.Core.IView)value);
+            Insert(index, (Brivelin.CyCore.IView)value);
         }
         /// <summary>
         /// Returns a read-only <see cref="ViewCollList"/> wrapper for the specified <see cref="Array"/>.
@@ -929,7 +928,7 @@ namespace Brivelin.CyCore.Collections
         /// Removes the first occurrence of a specific <see cref="IView"/> from the <see cref="Array"/>.
         /// </summary>
         /// <param name="value">The <see cref="IView"/> to remove from the <see cref="Array"/>.</param>
-        public void Remove(Brivelin.CyCore.Core.IView value)
+        public void Remove(Brivelin.CyCore.IView value)
         {
             // Goes through the virtual RemoveAt, so on a read-only wrapper this throws when a
             // match exists and does nothing when none does.
@@ -941,7 +940,7 @@ namespace Brivelin.CyCore.Collections
         }
         void IList.Remove(Object value)
         {
-            Remove((Brivelin.CyCore.Core.IView)value);
+            Remove((Brivelin.CyCore.IView)value);
         }
         /// <summary>
         /// Removes the element at the specified index.
@@ -1109,11 +1108,11 @@ namespace Brivelin.CyCore.Collections
         /// <returns>
         /// A <b>Array</b> containing copies of the elements of the <see cref="Array"/>.
         /// </returns>
-        public Brivelin.CyCore.Core.IView[] ToArray()
+        public Brivelin.CyCore.IView[] ToArray()
         {
             // The result is sized to Count, not Capacity. It is a new array, but holds the same
             // IView references.
-            var destinationArray = new Brivelin.CyCore.Core.IView[_data.Count];
+            var destinationArray = new Brivelin.CyCore.IView[_data.Count];
             Array.Copy(_data.Items, destinationArray, _data.Count);
             return destinationArray;
         }
@@ -1141,7 +1140,7 @@ namespace Brivelin.CyCore.Collections
         /// count slots of items are copied, so a source list's unused capacity is never appended.
         /// An empty range returns before any uniqueness check or growth.
         /// </summary>
-        private void AddRange(Brivelin.CyCore.Core.IView[] items, Int32 count)
+        private void AddRange(Brivelin.CyCore.IView[] items, Int32 count)
         {
             if (count == 0)
             {
@@ -1192,7 +1191,7 @@ namespace Brivelin.CyCore.Collections
         /// is null, is a duplicate. Note that this throws NotSupportedException, while enabling
         /// uniqueness over existing duplicates throws InvalidOperationException.
         /// </summary>
-        private void CheckUnique(Brivelin.CyCore.Core.IView value)
+        private void CheckUnique(Brivelin.CyCore.IView value)
         {
             if (IndexOf(value) >= 0)
             {
@@ -1203,7 +1202,7 @@ namespace Brivelin.CyCore.Collections
         /// Used when replacing by index: a match at the slot being overwritten is allowed, so
         /// assigning an element back to its own position does not count as a duplicate.
         /// </summary>
-        private void CheckUnique(Brivelin.CyCore.Core.IView value, Int32 index)
+        private void CheckUnique(Brivelin.CyCore.IView value, Int32 index)
         {
             var i = IndexOf(value);
             if (i >= 0)

@@ -2,9 +2,7 @@ using System;
 using System.Collections;
 using System.Drawing;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.Geometry;
 using Brivelin.CyMath;
-using Brivelin.CyMath.Mat;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
@@ -12,9 +10,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Win32;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
-using Brivelin.CyView.Public;
-using Brivelin.CyView.GUI;
-using Brivelin.CyView.Geometry;
 
 namespace Brivelin.CyCore.Cursors
 {

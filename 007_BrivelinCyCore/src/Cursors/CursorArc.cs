@@ -6,7 +6,6 @@ using Brivelin.CyGUI;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Public;
 using Brivelin.PrilaZo;
 
 namespace Brivelin.CyCore.Cursors

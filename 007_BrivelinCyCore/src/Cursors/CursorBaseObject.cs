@@ -14,7 +14,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Public;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex.Collections;
 using Brivelin.MeltaBex.Public;

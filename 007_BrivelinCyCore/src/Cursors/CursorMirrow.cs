@@ -4,13 +4,11 @@ using System;
 using System.Drawing;
 
 using Brivelin.CyMath;
-using Brivelin.CyCore.BaseObjects;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.Constructions;
 using Brivelin.MeltaBex.Public;
 
 #endregion

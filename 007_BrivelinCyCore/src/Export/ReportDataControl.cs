@@ -2,7 +2,6 @@ using System;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
-using Brivelin.CodeModel;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Controls;
 using Brivelin.PrilaZo;

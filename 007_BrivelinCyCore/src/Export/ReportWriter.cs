@@ -3,11 +3,9 @@ using System.Data;
 using System.Diagnostics;
 using System.IO;
 using System.Windows.Forms;
-using Brivelin.CodeModel;
 using Brivelin.PrilaZo.IO;
 using Brivelin.CyGUI;
 using Brivelin.CyCore.Collections;
-using combit.ListLabel23;
 
 namespace Brivelin.CyCore.Export
 {

@@ -7,34 +7,24 @@ using System.IO;
 using System.Drawing.Drawing2D;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Utilities;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Serialization;
-using Brivelin.CyCore.UserSettings;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyCore.Text;
-using Brivelin.CyCore.Units;
 
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.IO;
 using Brivelin.PrilaZo.Attributes;
 
 using Brivelin.MeltaBex;
-using Brivelin.MeltaBex.Utility;
-using Brivelin.MeltaBex.Visualizer;
 
 using Brivelin.DalraVel;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
-using Brivelin.CyMath.Utility;
 
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Menubars;
-using Brivelin.CyGUI.Toolbars;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyGUI.ProjectExplorer;
 
-using Brivelin.DalraVel.Graphics2D;
 
 namespace Brivelin.CyCore.Graphics2D
 {

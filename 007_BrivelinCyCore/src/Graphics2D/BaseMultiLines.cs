@@ -13,7 +13,6 @@ namespace Brivelin.CyCore.Graphics2D {
 	using Brivelin.CyMath.Geo2D;
 	using Brivelin.CyMath.Geo3D;
 	using Brivelin.CyMath.Collections;
-	using Brivelin.MeltaBex.Base;
 	using Brivelin.CyCore.V2D;
 	
 	/// <summary>

@@ -12,7 +12,6 @@ namespace Brivelin.CyCore.Graphics2D {
 	using Brivelin.CyMath.Geo2D;
 	using Brivelin.CyMath.Geo3D;
 	using Brivelin.CyMath.Collections;
-	using Brivelin.MeltaBex.Base;
 
 	/// <summary>
 	/// BasePoly inserts a poly with one or more points into the 3D & 2D drawings.

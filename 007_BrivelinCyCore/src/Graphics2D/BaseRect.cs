@@ -3,17 +3,13 @@ using System;
 using System.Collections;
 using System.Runtime.Serialization;
 
-using Brivelin.CyCore.Base;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Project;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Windows;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Visualization.Export;
 using Brivelin.PrilaZo.Attributes;
 #endregion ***** using *****
 

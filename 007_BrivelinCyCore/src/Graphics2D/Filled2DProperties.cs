@@ -4,14 +4,12 @@ using System.Runtime.Serialization;
 
 using Brivelin.CyMath;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Themes;
 using Brivelin.CyGUI.Drawing;
 
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Configuration;
 
-using Brivelin.CyCore.Utilities;
 
 namespace Brivelin.CyCore.Graphics2D
 {

@@ -4,7 +4,6 @@ using A = Brivelin.AString;
 
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
-using Brivelin.PrilaZo.Geometry;
 
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
@@ -17,8 +16,6 @@ using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Properties;
-using Brivelin.CyCore.EventArguments;
 using Brivelin.CyCore.V2D;
 
 namespace Brivelin.CyCore.Graphics2D

@@ -12,7 +12,6 @@ using Brivelin.PrilaZo.Configuration;
 
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyGUI.Themes;
 
 namespace Brivelin.CyCore.Graphics2D
 {

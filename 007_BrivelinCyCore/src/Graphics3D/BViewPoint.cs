@@ -5,7 +5,6 @@ using System.Drawing.Imaging;
 using System.IO;
 using System.Runtime.Serialization;
 using System.Windows.Forms;
-using Brivelin.CyCore.Data;
 using Brivelin.CyCore.Settings;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;

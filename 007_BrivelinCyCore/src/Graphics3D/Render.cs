@@ -16,7 +16,6 @@ using Brivelin.PrilaZo.IO;
 using Brivelin.PrilaZo.Threading;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
-using Brivelin.CyCore.Logic;
 using Brivelin.CyCore.Settings;
 
 namespace Brivelin.CyCore.Graphics3D

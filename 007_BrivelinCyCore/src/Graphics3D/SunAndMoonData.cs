@@ -8,7 +8,6 @@ using Brivelin.MeltaBex.Public;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyCore.Graphics3D;
-using Brivelin.CyCore.UI;
 using Brivelin.PrilaZo.Configuration;
 
 

@@ -3,7 +3,6 @@ using Brivelin.CyGUI.Base;
 using Brivelin.CyCore.Graphics3D;
 using Brivelin.PrilaZo;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Fil;
 
 namespace Brivelin.CyCore.Graphics3D {
   /// <summary>

@@ -2,7 +2,6 @@ using System;
 
 
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.CS;
 using Brivelin.CyCore.Tools;
 
 using Brivelin.MeltaBex.Public;

@@ -1,11 +1,9 @@
 using System;
 using System.Windows.Forms;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyGUI.Elements;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.DalraVel;
-using Brivelin.DalraVel.DynamicVisu;
 
 namespace Brivelin.CyCore.Guides {
     /// <summary>

@@ -5,10 +5,7 @@ using System.Windows.Forms;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
-using Brivelin.CyGUI.Dialogs;
-using Brivelin.CyGUI.Elements;
 using Brivelin.DalraVel;
-using Brivelin.DalraVel.DynamicVisu;
 using Brivelin.PrilaZo;
 
 namespace Brivelin.CyCore.Guides {

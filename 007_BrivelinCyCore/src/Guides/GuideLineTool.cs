@@ -2,7 +2,6 @@ using System;
 using System.Windows.Forms;
 using Brivelin.CyCore.Guides;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Gizmos;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;

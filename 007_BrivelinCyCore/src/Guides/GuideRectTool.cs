@@ -3,7 +3,6 @@ using Brivelin.CyMath;
 using System.Windows.Forms;
 using Brivelin.DalraVel;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyGUI.Draw.VarioSketch;
 
 
 namespace Brivelin.CyCore.Guides

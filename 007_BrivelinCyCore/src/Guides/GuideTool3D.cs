@@ -6,9 +6,7 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.HiddenLine;
 using Brivelin.PrilaZo;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.Tools.Selection;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Extension.DataBinding;
 
 namespace Brivelin.CyCore.Guides
 {

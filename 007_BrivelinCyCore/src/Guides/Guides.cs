@@ -3,9 +3,7 @@ using System.Text;
 using Brivelin.PrilaZo;
 using Brivelin.DalraVel;
 using Brivelin.CyGUI;
-using Brivelin.CyGUI.Draw.VarioSketch;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.RoutineScan;
 
 
 namespace Brivelin.CyCore.Guides

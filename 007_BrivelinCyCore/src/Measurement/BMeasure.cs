@@ -19,21 +19,14 @@ using Brivelin.CyMath.Collections;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Attributes;
 using Brivelin.CyCore.Serialization;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Modelling;
-using Brivelin.CyCore.Modelling.Collections;
-using Brivelin.CyCore.Serialization.Collections;
 using Brivelin.CyCore.UndoRedo;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyCore.Text;
 
-using Brivelin.CyGUI.Inspector;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Tools;
-using Brivelin.CyGUI.Util;
 using Brivelin.CyGUI.Drawing;
 
 namespace Brivelin.CyCore.Measurement

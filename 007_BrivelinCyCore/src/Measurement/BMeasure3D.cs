@@ -3,12 +3,10 @@ using System.Text;
 using System.Runtime.Serialization;
 
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Dialogs;
 
 using Brivelin.CyMath;
 using Brivelin.MeltaBex.Public;
 using Brivelin.PrilaZo;
-using Brivelin.CyCore.Dialogs;
 
 namespace Brivelin.CyCore.Measurement
 {

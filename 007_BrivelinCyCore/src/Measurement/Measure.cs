@@ -7,10 +7,7 @@ using System.Windows.Forms;
 using System.Xml.Serialization;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
-using Brivelin.CyGUI.Dialogs;
-using Brivelin.CyMath.MathConst;
 using Brivelin.DalraVel;
-using Brivelin.PrilaZo.Serialize;
 using Brivelin.MeltaBex;
 
 namespace Brivelin.CyCore.Measurement

@@ -6,7 +6,6 @@ using System.Windows.Forms;
 using Brivelin.CyMath;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyGUI.Utils;
 using Brivelin.CyGUI.Controls;
 
 namespace Brivelin.CyCore.Measurement

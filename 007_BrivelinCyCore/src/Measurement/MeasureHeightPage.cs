@@ -5,7 +5,6 @@ using System.Windows.Forms;
 using Brivelin.CyMath;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyGUI.Utils;
 using Brivelin.CySolid;
 
 namespace Brivelin.CyCore.Measurement

@@ -1,7 +1,6 @@
 using System.Windows.Forms;
 using Brivelin.CyMath;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Utils;
 using Brivelin.CySolid;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Measurement;

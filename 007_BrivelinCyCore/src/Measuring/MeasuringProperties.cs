@@ -8,7 +8,6 @@ using Brivelin.CyGUI.Drawing;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.Convert;
 
 namespace Brivelin.CyCore.Measuring
 {

@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using System.Drawing;
 
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Commands;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyGUI.Base;
@@ -11,7 +10,6 @@ using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Graphics;
 using Brivelin.PrilaZo.Windows.Forms;
 
 namespace Brivelin.CyCore.Measuring

@@ -1,6 +1,5 @@
 using System;
 using System.Windows.Forms;
-using Brivelin.CyGUI.Imaging;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;

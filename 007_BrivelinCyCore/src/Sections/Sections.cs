@@ -3,7 +3,6 @@ namespace Brivelin.CyCore.Sections
 	using A;
 	using Brivelin.CyCore;
 	using Brivelin.CyCore.Cursors;
-	using Brivelin.CyCore.Markers;
 	using Brivelin.CyCore.Text;
 	using Brivelin.CyCore.Tools;
 	using Brivelin.CyGUI.Base;

@@ -7,24 +7,11 @@ using System.Runtime.Serialization.Formatters.Binary;
 using Infragistics.Win.UltraWinTree;
 
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.Entities;
-using Brivelin.CyCore.Misc;
 using Brivelin.CyCore.Views;
-using Brivelin.CyCore.Documents;
-using Brivelin.CyCore.Visu;
 
 using Brivelin.CyMath;
 using Brivelin.PrilaZo;
-using Brivelin.CySolidGE;
-using Brivelin.CySolidGE.Environment;
-using Brivelin.CySolidGE.Elements;
-using Brivelin.CySolidGE.Compositions;
-using Brivelin.CySolidGE.Serialization;
 using Brivelin.DalraVel;
-using Brivelin.DalraVel.Applications;
-using Brivelin.CyGUI.Design;
-using Brivelin.CyGUI.Design.Documents;
-using Brivelin.CyCore.Controller;
 using Brivelin.CyCore.Collections;
 using System.Windows.Forms;
 

@@ -9,7 +9,6 @@ namespace Brivelin.CyCore.Serialization
 	using Brivelin.PrilaZo;
 	using Brivelin.PrilaZo.Globalization;
 	using Brivelin.PrilaZo.IO;
-	using Brivelin.PrilaZo.Mathematics;
 	using Brivelin.PrilaZo.Serialization;
 	using Brivelin.MeltaBex.Files;
 	using Brivelin.MeltaBex.Public;

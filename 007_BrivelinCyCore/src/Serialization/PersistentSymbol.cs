@@ -4,7 +4,6 @@ using System.Runtime;
 
 using Brivelin.CyCore.V2D;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Entities;
 
 using Brivelin.CyMath;
 using Brivelin.PrilaZo;

@@ -1,5 +1,4 @@
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Dialogs;
 
 namespace Brivelin.CyCore.Settings
 {

@@ -1,6 +1,5 @@
 using System;
 
-using Infragistics.Shared;
 using Infragistics.Win.UltraWinTree;
 
 using Brivelin.CyCore.Collections;

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Pages;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyGUI.Controls;
 using Brivelin.CyGUI.Drawing.CustomHatches;

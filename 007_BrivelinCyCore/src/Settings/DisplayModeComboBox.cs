@@ -4,7 +4,6 @@ using System.Resources;
 
 using Brivelin.CyCore;
 using Brivelin.CyGUI.Controls;
-using Brivelin.DalraVel.Exporter;
 using Brivelin.MeltaBex.Public;
 
 namespace Brivelin.CyCore.Settings

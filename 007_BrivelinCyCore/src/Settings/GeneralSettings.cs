@@ -1,7 +1,6 @@
 using System;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Pages;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyGUI.Controls;
 

@@ -2,7 +2,6 @@ using System;
 using System.ComponentModel;
 using System.Windows.Forms;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Pages;
 using Brivelin.CyGUI.Controls;
 using Brivelin.PrilaZo;
 using System.Drawing;

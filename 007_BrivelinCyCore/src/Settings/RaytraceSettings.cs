@@ -6,7 +6,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.Serialization;
 using Brivelin.MeltaBex.Public;
-using Brivelin.MeltaBex.Visualisation;
 using Brivelin.Preview;
 
 namespace Brivelin.CyCore.Settings

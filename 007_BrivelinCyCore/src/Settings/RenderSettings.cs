@@ -11,11 +11,7 @@ using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyGUI.Base;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
-using Brivelin.CyCore.Tools.UnitsServices;
 using Brivelin.CyCore.Graphics3D;
-using Brivelin.CyCore.Base;
-using Brivelin.CyCore.Visu3D;
-using Brivelin.CyCore.Tools.Math;
 
 namespace Brivelin.CyCore.Settings
 {

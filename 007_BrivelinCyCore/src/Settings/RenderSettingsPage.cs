@@ -10,14 +10,7 @@ using Brivelin.CyCore.Graphics3D;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
-using Brivelin.PrilaZo.CommandDispatcher;
 using Brivelin.PrilaZo.IO;
-using Brivelin.CyGUI.Extensions;
-using Brivelin.CyCore.Extensions.Commands;
-using Brivelin.CyCore.Commands;
-using Brivelin.CyCore.Extensions.PropertiesExtensions;
-using Brivelin.CyCore.DialogElements;
-using Brivelin.CyCore.Extensions.DialogElements;
 
 #endregion
 

@@ -2,8 +2,6 @@
 
 using System;
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Util;
-using Brivelin.PrilaZo.Base;
 using Brivelin.PrilaZo.Configuration;
 using System.Drawing;
 
@@ -11,7 +9,6 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Graphics3D;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo.Serialization;
-using Brivelin.PrilaZo.Info;
 using Brivelin.CyCore.Collections;
 
 #endregion

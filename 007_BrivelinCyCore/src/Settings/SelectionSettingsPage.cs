@@ -6,9 +6,6 @@ namespace Brivelin.CyCore.Settings
 	using System.Windows.Forms;
 	using System.Data;
 	using Brivelin.PrilaZo;
-	using Brivelin.PrilaZo.Debug;
-	using Brivelin.PrilaZo.Dynamic;
-	using Brivelin.PrilaZo.Reflection;
 	using Brivelin.CyGUI.Base;
 	using Brivelin.CyGUI.Controls;
 	using Brivelin.CyGUI.Controls.ColorSelection;

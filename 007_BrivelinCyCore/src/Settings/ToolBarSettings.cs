@@ -1,4 +1,3 @@
-using Brivelin.CyGUI.Controls.Menus;
 
 namespace Brivelin.CyCore.Settings
 {

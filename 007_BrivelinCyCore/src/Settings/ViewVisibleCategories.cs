@@ -2,7 +2,6 @@ using System;
 
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Types;
 using Brivelin.CyCore.Collections;
 using Infragistics.Win.UltraWinTree;
 using System.Windows.Forms;

@@ -9,7 +9,6 @@ namespace Brivelin.CyCore.Text
 	using Brivelin.CyMath.Geo3D;
 
 	using Brivelin.CyGUI.Drawing;
-	using Brivelin.CyGUI.Imaging;
 	using CyGI = Brivelin.CyGUI.Imaging;
 
 	/// <summary>

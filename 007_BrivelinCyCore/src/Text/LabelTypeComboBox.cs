@@ -5,7 +5,6 @@ namespace Brivelin.CyCore.Text
 	using Brivelin.CyGUI.Base;
 	using Brivelin.CyGUI.Controls;
 
-	using Brivelin.CyGUI.Imaging;
 	using CyGI = Brivelin.CyGUI.Imaging;
 
 	/// <summary>

@@ -10,7 +10,6 @@ namespace Brivelin.CyCore.Text
 	using Brivelin.CyMath;
 	using Brivelin.CyMath.Geo3D;
 	using Brivelin.PrilaZo;
-	using Brivelin.PrilaZo.CFile;
 	using Brivelin.PrilaZo.Windows.Forms;
 
 	using Brivelin.CyGUI.Drawing;

@@ -6,7 +6,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.CyMath;
-using Brivelin.CyMath.Geometry;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyGUI.Controls;

@@ -1,5 +1,4 @@
 using System.Drawing;
-using Brivelin.PrilaZo.Observing;
 using Brivelin.CyMath;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyCore.Cursors;

@@ -1,6 +1,5 @@
 using Brivelin.CyMath;
 using Brivelin.CyCore.Cursors;
-using Brivelin.PrilaZo.Observing;
 
 namespace Brivelin.CyCore.Tools
 {

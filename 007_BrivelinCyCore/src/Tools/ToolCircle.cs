@@ -9,7 +9,6 @@ using Brivelin.CyCore.Cursors;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyCore.V2D;
-using Brivelin.CyMath.Core;
 using Cursor = Brivelin.CyCore.Cursors.Cursor;
 
 namespace Brivelin.CyCore.Tools

@@ -7,7 +7,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.IO;
 using Brivelin.PrilaZo.Resource;
-using Brivelin.Command;
 using Brivelin.CyCore.Cursors;
 
 namespace Brivelin.CyCore.Tools

@@ -3,7 +3,6 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Utility;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Resource;
 

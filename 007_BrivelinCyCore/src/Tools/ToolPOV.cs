@@ -3,7 +3,6 @@ using System.Text;
 
 using Brivelin.PrilaZo;
 
-using Brivelin.PrilaZo.Undo;
 
 using Brivelin.CyGUI.Base;
 

@@ -2,7 +2,6 @@ using System;
 using System.Windows.Forms;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyCore.Cursors;
-using CyGUI;
 using Brivelin.CyGUI.Controls;
 using Infragistics.Win.UltraWinEditors;
 using System.ComponentModel;

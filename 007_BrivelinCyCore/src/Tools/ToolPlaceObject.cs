@@ -12,7 +12,6 @@ using Brivelin.MeltaBex.Public;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.IO;
-using Brivelin.MeltaBex.Public.Util;
 using Brivelin.PrilaZo.Resource;
 
 namespace Brivelin.CyCore.Tools

@@ -2,7 +2,6 @@ using System;
 using System.Text;
 using Brivelin.CyGUI.Controls;
 using System.Windows.Forms;
-using CyGUI;
 using Brivelin.CyCore;
 using System.ComponentModel;
 using Brivelin.PrilaZo;

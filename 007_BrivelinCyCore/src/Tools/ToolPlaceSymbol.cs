@@ -1,4 +1,3 @@
-using Brivelin.PrilaZo.Undo;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Graphics2D;

@@ -6,7 +6,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.Resource;
-using Brivelin.Command;
 using System.Text;
 using System.Windows.Forms;
 using Brivelin.CyCore.UndoRedo;

@@ -6,10 +6,8 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.Resource;
-using Brivelin.Command;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Utility;
 using Brivelin.CyCore.Cursors;
 
 

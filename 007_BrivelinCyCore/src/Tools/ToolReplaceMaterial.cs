@@ -2,7 +2,6 @@ using System.Windows.Forms;
 
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyMath;
-using Brivelin.PrilaZo.Localization;
 using Brivelin.PrilaZo.Win32;
 using Brivelin.MeltaBex.Public;
 

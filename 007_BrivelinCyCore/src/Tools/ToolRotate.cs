@@ -4,7 +4,6 @@ using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.PrilaZo.Localization;
 using Brivelin.PrilaZo.Win32;
 using Brivelin.MeltaBex.Public;
 using Brivelin.MeltaBex.SceneGraph;

@@ -5,11 +5,8 @@ using System.Drawing;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.MeltaBex.Public;
-using Brivelin.MeltaBex.Projection;
-using Brivelin.PrilaZo.Observing;
 
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Windows;
 
 namespace Brivelin.CyCore.Tools
 {

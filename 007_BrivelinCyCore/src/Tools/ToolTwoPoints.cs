@@ -5,8 +5,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
-using Brivelin.MeltaBex.Conversion;
-using Brivelin.MeltaBex.Projection;
 using Brivelin.CyCore.Cursors;
 using Cursor = Brivelin.CyCore.Cursors.Cursor;
 

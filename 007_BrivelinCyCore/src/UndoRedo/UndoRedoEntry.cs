@@ -5,9 +5,7 @@ using System.Windows.Forms;
 using System.ComponentModel;
 using Brivelin.PrilaZo;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Drawing;
 using Brivelin.CyGUI.Controls;
-using Brivelin.CyGUI.Controls.UInfragistics;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 

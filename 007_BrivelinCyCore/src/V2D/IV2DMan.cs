@@ -2,7 +2,6 @@ using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyCore.Collections;
-using Brivelin.MeltaBex.ViewMap;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Geo2D;
 

@@ -11,7 +11,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyCore.Graphics2D;
-using Brivelin.CyCore.Public;
 using HiddenLine = Brivelin.CyMath.HiddenLine;
 
 namespace Brivelin.CyCore.V2D

@@ -5,7 +5,6 @@ using System.ComponentModel;
 using System.Drawing;
 
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Common;
 using Brivelin.CyMath;
 using Brivelin.MeltaBex;
 using Brivelin.CyGUI;

@@ -6,7 +6,6 @@ using Infragistics.Win;
 using Infragistics.Win.UltraWinEditors;
 
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Common;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyGUI.Base;
 

@@ -5,7 +5,6 @@ using Infragistics.Win;
 using Infragistics.Win.UltraWinEditors;
 
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Common;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
 

@@ -1,14 +1,11 @@
 using System.Drawing;
 using Brivelin.CyMath;
-using Brivelin.CyMath.Arith;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI;
-using Brivelin.CyGUI.Design;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyCore.Cursors.PointConstruction;
-using Brivelin.CyCore.Properties;
 
 namespace Brivelin.CyCore.Cursors.PointConstruction
 {

@@ -1,8 +1,6 @@
 using System;
 using System.Linq;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Shapes;
-using Brivelin.CyCore.Solids;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
-using Brivelin.PrilaZo.Attributes.Editing;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyCore.Collections;
 using System.Windows.Forms;

@@ -7,7 +7,6 @@ namespace Brivelin.CyCore.Tools.MultiCopy
     using Brivelin.CyGUI.Controls;
     using Brivelin.CyMath.Util;
     using Brivelin.PrilaZo;
-    using Infragistics.Shared;
     using Infragistics.Win;
     using Infragistics.Win.Misc;
     using Infragistics.Win.UltraWinEditors;

@@ -7,14 +7,10 @@ using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Collections;
 using Brivelin.MeltaBex.Public;
 using Brivelin.MeltaBex.SceneGraph;
-using Brivelin.MeltaBex.Util;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.UndoRedo;
-using Brivelin.CyCore.Geo2D;
-using Brivelin.CyCore.Geo3D;
-using Brivelin.CyCore.Constraints;
 
 namespace Brivelin.CyCore.Tools.MultiCopy
 {

@@ -1,8 +1,4 @@
-using Brivelin.MeltaBex.ViewMap;
-using Brivelin.CyGUI.Renderer;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Viewing;
-using Brivelin.CySolid.Terrain.MapProjection;
 using Brivelin.CyMath;
 using Brivelin.CySolid;
 using Brivelin.CyCore.V2D;

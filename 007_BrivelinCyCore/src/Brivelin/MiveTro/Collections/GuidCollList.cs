@@ -3,7 +3,7 @@ using System.Collections;
 using System.Diagnostics.CodeAnalysis;
 
 
-namespace Brivelin.MiveTro.Collections
+namespace Brivelin.CyCore.Collections
 {
 	/// <summary>
 	/// The list keeps its items in a Data object that a read-only view can share. Items holds at

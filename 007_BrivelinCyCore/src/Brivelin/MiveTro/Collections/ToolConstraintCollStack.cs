@@ -1,9 +1,8 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
-using Brivelin.MiveTro.Tools;
 
-namespace Brivelin.MiveTro.Collections
+namespace Brivelin.CyCore.Collections
 {
 	/// <summary>
 	/// Array-backed LIFO stack of ToolConstraint: Items[0..Count-1] hold the elements, the top is

@@ -1,4 +1,4 @@
-namespace Brivelin.MiveTro.Collections
+namespace Brivelin.CyCore.Collections
 {
 	using System;
 	using System.Collections;

@@ -2,7 +2,7 @@ using System;
 using System.Collections;
 using NineRays.Obfuscator;
 
-namespace Brivelin.MiveTro.Collections
+namespace Brivelin.CyCore.Collections
 {
 	/// <summary>
 	/// Resizable list of IViewMap entries; when IsUnique is set, every insert path rejects a value

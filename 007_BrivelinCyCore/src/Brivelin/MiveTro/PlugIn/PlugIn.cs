@@ -1,21 +1,14 @@
 using System;
 using System.Windows.Forms;
 using System.Reflection;
-using Brivelin.MiveTro.Collections;
-using Brivelin.MiveTro.Settings;
-using Brivelin.MiveTro.Tools;
+using Brivelin.CyCore.Collections;
 using Brivelin.PrilaZo;
 using Brivelin.DalraVel;
 using Brivelin.CyMath;
 using Brivelin.MeltaBex;
-using Brivelin.CyGUI.GUI;
-using Brivelin.CyGUI.Printing.ListLabel;
-using Brivelin.CyGUI.Docking;
-using Brivelin.CyGUI.Collections;
-using Brivelin.CyGUI.Views;
 using System.Drawing;
 
-namespace Brivelin.MiveTro.PlugIn
+namespace Brivelin.CyCore.PlugIn
 {
 
     /// <summary>
