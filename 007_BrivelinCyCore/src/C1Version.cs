@@ -9,7 +9,7 @@ using Brivelin.CyGUI;
 using Brivelin.CyMath;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex;
-using CySpecialEdition = CyCore.Licensing.CySpecialEdition;
+using CySpecialEdition = Brivelin.CyCore.EditionInfo;
 
 namespace Brivelin.CyCore {
 	/// <summary>

@@ -42,12 +42,16 @@ namespace Brivelin.CyCore
 		{
 			// Copies the resource image into a new Bitmap, so callers own and may dispose it. A
 			// missing name makes this throw.
-			return new Bitmap((Image)images.GetObject(name));
+			// The image resources are not in the sources: a missing one is a blank placeholder.
+			try { return new Bitmap((Image)images.GetObject(name)); }
+			catch (MissingManifestResourceException) { return new Bitmap(16, 16); }
 		}
 
 		public static string GetString(string name)
 		{
-			return strings.GetString(name);
+			// The string resources are not in the sources: without them the name comes back.
+			try { return strings.GetString(name); }
+			catch (MissingManifestResourceException) { return name; }
 		}
 		
 		public static Guid GetGuid(string guidName)

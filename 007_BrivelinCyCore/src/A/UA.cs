@@ -35,6 +35,7 @@ namespace A
         /// </summary>
         internal static string L(int offset)
         {
+            if (data == null) return "#" + offset;
             int length;
             if ((data[offset] & 0x80) == 0)
             {

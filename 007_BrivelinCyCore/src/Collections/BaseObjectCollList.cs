@@ -10,7 +10,7 @@ namespace Brivelin.CyCore.Collections
 	/// </summary>
 	[Serializable]
 	//------------------------------
-	public class BaseObjectCollList : IIBaseObjectList
+	public class BaseObjectCollList : IIBaseObjectList, System.Collections.IList, System.Collections.ICollection, System.Collections.IEnumerable
 	//------------------------------
 
 	{

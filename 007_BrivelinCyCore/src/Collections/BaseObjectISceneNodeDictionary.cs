@@ -6,7 +6,7 @@ using NineRays.Obfuscator;
 namespace Brivelin.CyCore.Collections
 {
 	[Serializable]
-	public partial class BaseObjectISceneNodeDictionary : IBaseObjectISceneNodeDictionary, ICloneable
+	public partial class BaseObjectISceneNodeDictionary : IBaseObjectISceneNodeDictionary, ICloneable, System.Collections.ICollection, System.Collections.IEnumerable
 	{
 		[NotObfuscate]
 		private readonly Data _data;
@@ -753,7 +753,7 @@ namespace Brivelin.CyCore.Collections
 		}
 		
 		[Serializable]
-		private sealed class KeyList : IBaseObjectList
+		private sealed class KeyList : IBaseObjectList, System.Collections.IList, System.Collections.ICollection, System.Collections.IEnumerable
 		{
 			private readonly Data _data;
 			
@@ -916,7 +916,7 @@ namespace Brivelin.CyCore.Collections
 		}
 		
 		[Serializable]
-		private sealed class KeyEnumerator : IBaseObjectEnumerator
+		private sealed class KeyEnumerator : IBaseObjectEnumerator, System.Collections.IEnumerator
 		{
 			private readonly Data _data;
 			private int _count;
@@ -968,7 +968,7 @@ namespace Brivelin.CyCore.Collections
 		}
 		
 		[Serializable]
-		private sealed class ValueList : IISceneNodeList
+		private sealed class ValueList : IISceneNodeList, System.Collections.IList, System.Collections.ICollection, System.Collections.IEnumerable
 		{
 			private readonly Data _data;
 			
@@ -1132,7 +1132,7 @@ namespace Brivelin.CyCore.Collections
 		}
 		
 		[Serializable]
-		private sealed class ValueEnumerator : IISceneNodeEnumerator
+		private sealed class ValueEnumerator : IISceneNodeEnumerator, System.Collections.IEnumerator
 		{
 			private readonly Data _data;
 			private int _count;

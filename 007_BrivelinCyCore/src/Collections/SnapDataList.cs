@@ -9,7 +9,7 @@ namespace Brivelin.CyCore.Collections
 	/// Implements a collection of <see cref='SnapData'/> objects.
 	/// </summary>
 	[ Serializable()]
-	public class SnapDataList : ISnapDataList,ICloneable
+	public class SnapDataList : ISnapDataList,ICloneable, System.Collections.IList, System.Collections.ICollection, System.Collections.IEnumerable
 	{
 		/// <summary>
 		/// The storage object is shared with any read-only wrapper made by ReadOnly, so changes
@@ -895,7 +895,7 @@ namespace Brivelin.CyCore.Collections
 		}
 
 		[Serializable]
-		private sealed class Enumerator:  ISnapDataEnumerator
+		private sealed class Enumerator:  ISnapDataEnumerator, System.Collections.IEnumerator
 		{
 			private	readonly Data		_data;
 			private	int 				_count;

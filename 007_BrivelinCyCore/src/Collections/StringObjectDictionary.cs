@@ -588,7 +588,7 @@ namespace Brivelin.CyCore.Collections
 		/// change as the dictionary changes.
 		/// </summary>
 		[Serializable]
-		sealed private class KeyList : IStringList
+		sealed private class KeyList : IStringList, System.Collections.IList, System.Collections.ICollection, System.Collections.IEnumerable
 		{
 			#region Constructors
 
@@ -921,7 +921,7 @@ namespace Brivelin.CyCore.Collections
 		#region KeyEnumerator
 
 		[Serializable]
-		sealed private class KeyEnumerator : IStringEnumerator
+		sealed private class KeyEnumerator : IStringEnumerator, System.Collections.IEnumerator
 		{
 			#region Constructor
 
@@ -1024,7 +1024,7 @@ namespace Brivelin.CyCore.Collections
 		/// rules as KeyList.
 		/// </summary>
 		[Serializable]
-		sealed private class ValueList : IObjectList
+		sealed private class ValueList : IObjectList, System.Collections.IList, System.Collections.ICollection, System.Collections.IEnumerable
 		{
 			#region Constructors
 
@@ -1355,7 +1355,7 @@ namespace Brivelin.CyCore.Collections
 		#region ValueEnumerator
 
 		[Serializable]
-		sealed private class ValueEnumerator : IObjectEnumerator
+		sealed private class ValueEnumerator : IObjectEnumerator, System.Collections.IEnumerator
 		{
 			#region Constructor
 

@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using Brivelin.CyCore.PlugIn;
 using NineRays.Obfuscator;
 
 namespace Brivelin.CyCore.Collections
@@ -9,7 +10,7 @@ namespace Brivelin.CyCore.Collections
 	/// </summary>
 	/// <remarks>Auto-generated class.</remarks>
 	[Serializable]
-	public class ToolsDataList : IToolsDataList{
+	public class ToolsDataList : IToolsDataList, System.Collections.IList, System.Collections.ICollection, System.Collections.IEnumerable{
 		/// <summary>
 		/// Initializes a new instance of the ToolsDataList class with the specified data.
 		/// </summary>
@@ -705,7 +706,7 @@ namespace Brivelin.CyCore.Collections
 		/// </summary>
 		/// <remarks>Auto-generated method.</remarks>
 		[Serializable]
-		private sealed class Enumerator : IToolsDataEnumerator{
+		private sealed class Enumerator : IToolsDataEnumerator, System.Collections.IEnumerator{
 			private readonly Data _data;
 			private int _count;
 			private int _index;

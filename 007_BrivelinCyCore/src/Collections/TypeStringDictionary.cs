@@ -782,7 +782,7 @@ namespace Brivelin.CyCore.Collections {
         /// to the list.
         /// </summary>
         [Serializable()]
-        private sealed class KeyList : ITypeList {
+        private sealed class KeyList : ITypeList, System.Collections.IList, System.Collections.ICollection, System.Collections.IEnumerable {
             readonly FT _data;
             internal KeyList(FT data) {
                 _data = data;
@@ -965,7 +965,7 @@ namespace Brivelin.CyCore.Collections {
         /// searched like any other.
         /// </summary>
         [Serializable()]
-        private sealed class ValueList : IStringList {
+        private sealed class ValueList : IStringList, System.Collections.IList, System.Collections.ICollection, System.Collections.IEnumerable {
             readonly FT _data;
             internal ValueList(FT data) {
                 _data = data;
@@ -1150,7 +1150,7 @@ namespace Brivelin.CyCore.Collections {
         /// index, goes unnoticed and is seen by later reads.
         /// </summary>
         [Serializable()]
-        private sealed class Enumerator : ITypeStringEnumerator {
+        private sealed class Enumerator : ITypeStringEnumerator, System.Collections.IEnumerator, System.Collections.IDictionaryEnumerator {
             readonly FT _data;
             int _count;
             int _index;
@@ -1317,7 +1317,7 @@ namespace Brivelin.CyCore.Collections {
         /// Traversal based on the Type's.
         /// </summary>
         [Serializable()]
-        private sealed class KeyEnumerator : ITypeEnumerator {
+        private sealed class KeyEnumerator : ITypeEnumerator, System.Collections.IEnumerator {
             readonly FT _data;
             int _count;
             int _index;
@@ -1390,7 +1390,7 @@ namespace Brivelin.CyCore.Collections {
         /// Traversal based on the string's.
         /// </summary>
         [Serializable()]
-        private sealed class ValueEnumerator : IStringEnumerator {
+        private sealed class ValueEnumerator : IStringEnumerator, System.Collections.IEnumerator {
             readonly FT _data;
             int _count;
             int _index;

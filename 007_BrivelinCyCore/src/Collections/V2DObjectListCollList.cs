@@ -11,13 +11,13 @@ namespace Brivelin.CyCore.Collections
 	/// A strongly typed collection of <see cref="V2DObjectList"/> objects.
 	/// </summary>
 	[Serializable]
-	public class V2DObjectListCollList : IV2DObjectListList
+	public class V2DObjectListCollList : IV2DObjectListList, System.Collections.IList, System.Collections.ICollection, System.Collections.IEnumerable
 	{
 		/// <summary>
 		/// Implements a strongly typed wrapper around <see cref="ArrayList.GetEnumerator"/>.
 		/// </summary>
 		[Serializable]
-		private sealed class Enumerator : IV2DObjectListEnumerator
+		private sealed class Enumerator : IV2DObjectListEnumerator, System.Collections.IEnumerator
 		{
 			/// <summary>
 			/// The enumerator reads the shared Data rather than a copied array, so it sees the live

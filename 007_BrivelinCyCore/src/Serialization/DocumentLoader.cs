@@ -2,6 +2,7 @@ namespace Brivelin.CyCore.Serialization
 {
 	using System;
 	using System.IO;
+	using System.ComponentModel;
 	using System.Runtime.Serialization;
 
 	using System.Collections.Generic;

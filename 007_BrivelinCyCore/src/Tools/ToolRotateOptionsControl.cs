@@ -2,7 +2,7 @@ using System;
 using System.ComponentModel;
 using System.Windows.Forms;
 using Brivelin.CyGUI.Controls;
-using UA = Brivelin.CyCore.UserAssist;
+using UA = A;
 
 namespace Brivelin.CyCore.Tools
 {

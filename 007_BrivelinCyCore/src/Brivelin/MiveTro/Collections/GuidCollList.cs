@@ -10,7 +10,7 @@ namespace Brivelin.CyCore.Collections
 	/// least Count slots, and the slots past Count hold default values.
 	/// </summary>
 	[Serializable]
-	public class GuidCollList : IGuidList, ICloneable
+	public class GuidCollList : IGuidList, ICloneable, System.Collections.IList, System.Collections.ICollection, System.Collections.IEnumerable
 	{
 		#region Serialized
 		//attributes
@@ -643,7 +643,7 @@ namespace Brivelin.CyCore.Collections
 
 		#region Conform.T
 		[Serializable]
-		private sealed class Enumerator : IGuidEnumerator
+		private sealed class Enumerator : IGuidEnumerator, System.Collections.IEnumerator
 		{
 			#region Data
 			private readonly Data _data;

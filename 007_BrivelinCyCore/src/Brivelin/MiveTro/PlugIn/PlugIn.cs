@@ -2,6 +2,8 @@ using System;
 using System.Windows.Forms;
 using System.Reflection;
 using Brivelin.CyCore.Collections;
+using Brivelin.CyCore.Settings;
+using Brivelin.CyCore.Tools;
 using Brivelin.PrilaZo;
 using Brivelin.DalraVel;
 using Brivelin.CyMath;

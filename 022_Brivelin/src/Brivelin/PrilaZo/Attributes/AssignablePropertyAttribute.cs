@@ -28,6 +28,10 @@ namespace Brivelin.PrilaZo.Attributes {
             this.propertyType = propertyType;
         }
         
+        public AssignablePropertyAttribute(Type resourceProviderType, string resourceID) :
+                this(resourceProviderType, resourceID, AssignablePropertyType.Simple) {
+        }
+        
         public string Description {
             get {
                 if ((this.getStringMethod != null)) {

@@ -10,7 +10,26 @@ namespace Brivelin.PrilaZo.Attributes
     BrowsableDataObject,
     AssignableDataObject,
     AssignableObject,
-    AssignableDataValue
+    AssignableDataValue,
+    Simple,
+    LabelText,
+    ReadOnly,
+    Edit,
+    DoubleType,
+    Composite,
+    Normal,
+    LookAndFeel,
+    Static,
+    ConvertibleObject,
+    Public,
+    PropGroup,
+    PageDialog,
+    DirectCast,
+    Dimension,
+    Copyable,
+    Container,
+    Color,
+    Any
   }
 
   #endregion

@@ -1,0 +1,16 @@
+// stand-in: the decryptor of the hidden-string blob; decodes nothing.
+namespace A
+{
+    using System.IO;
+
+    /// <summary>
+    /// stand-in: reads no hidden-string blob; returns no data, so UA gives the id back as text.
+    /// </summary>
+    internal static class QA
+    {
+        internal static byte[] L(long seed, Stream stream)
+        {
+            return null;
+        }
+    }
+}
