@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.PrilaZo;
-using Infragistics.Shared;
 using Infragistics.Win;
 using Infragistics.Win.Misc;
 

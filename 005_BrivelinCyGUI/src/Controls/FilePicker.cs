@@ -32,7 +32,7 @@ namespace Brivelin.CyGUI.Controls
     /// <summary>
     /// Initializes a new instance of the <see cref="FilePicker"/> class.
     /// </summary>
-    public FilePicker() : this(CyFileType.UserDefined)
+    public FilePicker() : this(CyFileType.Custom)
     {
     }
 
@@ -239,7 +239,7 @@ namespace Brivelin.CyGUI.Controls
 
     [Browsable(true)]
     [Category("FilePicker")]
-    [DefaultValue(CyFileType.UserDefined)]
+    [DefaultValue(CyFileType.Custom)]
     [Description("The 'CyFileType' to choose by this control.")]
     public CyFileType FileType
     {

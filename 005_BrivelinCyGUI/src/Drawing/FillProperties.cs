@@ -130,7 +130,7 @@ namespace Brivelin.CyGUI.Drawing
 			}			
 		}
 
-		[AssignableProperty(typeof(ResourceHelper), "strFillStyle")]
+		[AssignableProperty(typeof(ResourceHelper), "strFillStyle", AssignablePropertyType.AssignableDataValue)]
 		public FillStyle FillStyle
 		{
 			get
@@ -143,7 +143,7 @@ namespace Brivelin.CyGUI.Drawing
 			}
 		}
 
-		[AssignableProperty(typeof(ResourceHelper), "strFillColor")]
+		[AssignableProperty(typeof(ResourceHelper), "strFillColor", AssignablePropertyType.AssignableDataValue)]
 		public Color FillColor
 		{
 			get
@@ -156,7 +156,7 @@ namespace Brivelin.CyGUI.Drawing
 			}
 		}
 
-		[AssignableProperty(typeof(ResourceHelper), "strBackColor")]
+		[AssignableProperty(typeof(ResourceHelper), "strBackColor", AssignablePropertyType.AssignableDataValue)]
 		public Color BackColor
 		{
 			get
@@ -217,7 +217,7 @@ namespace Brivelin.CyGUI.Drawing
 			}
 		}
 		
-		[AssignableProperty(typeof(ResourceHelper), "strHatchStyle")]
+		[AssignableProperty(typeof(ResourceHelper), "strHatchStyle", AssignablePropertyType.AssignableDataValue)]
 		public HatchStyle HatchStyle
 		{
 			get
@@ -242,7 +242,7 @@ namespace Brivelin.CyGUI.Drawing
 			}
 		}
 
-		[AssignableProperty(typeof(ResourceHelper), "strLinearGradientMode")]
+		[AssignableProperty(typeof(ResourceHelper), "strLinearGradientMode", AssignablePropertyType.AssignableDataValue)]
 		public LinearGradientMode LinearGradientMode
 		{
 			get
@@ -255,7 +255,7 @@ namespace Brivelin.CyGUI.Drawing
 			}
 		}
 		
-		[AssignableProperty(typeof(ResourceHelper), "strCustomHatch")]
+		[AssignableProperty(typeof(ResourceHelper), "strCustomHatch", AssignablePropertyType.AssignableDataValue)]
 		public CustomHatch CHatch
 		{
 			// The getter creates an empty CustomHatch on first use, so it never returns null, even

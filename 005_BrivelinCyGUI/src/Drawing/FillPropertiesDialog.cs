@@ -75,7 +75,7 @@ namespace Brivelin.CyGUI.Drawing
 			{
 				// The control receives the same instance, not a copy, so edits land directly in
 				// Data.
-				this.fillPropertiesCtrl.SetFillPropertiesReference( fillProperties );			
+				this.fillPropertiesCtrl.ShowFillProperties( fillProperties );			
 				result = Brivelin.CyGUI.Base.UpdateDialogDataResult.DialogUpdated;
 			}
 			updatingDialogData = false;

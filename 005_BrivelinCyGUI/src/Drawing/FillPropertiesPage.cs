@@ -76,11 +76,11 @@ namespace Brivelin.CyGUI.Drawing
 					fillProperties.FillStyle = FillStyle.Solid;
 					// The style selector is disabled here but never re-enabled in this class, so
 					// the page stays colour-only once set up that way.
-					this.fillPropertiesCtrl.EnableStyle = false;
+					this.fillPropertiesCtrl.FillStyleEditingEnabled = false;
 				}
 				// The control edits this instance by reference, which is why the validate branch
 				// copies nothing.
-				this.fillPropertiesCtrl.SetFillPropertiesReference( fillProperties );			
+				this.fillPropertiesCtrl.ShowFillProperties( fillProperties );			
 				result = Brivelin.CyGUI.Base.UpdateDialogDataResult.DialogUpdated;
 			}
 			updatingDialogData = false;

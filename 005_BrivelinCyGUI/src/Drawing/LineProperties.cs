@@ -119,7 +119,7 @@ namespace Brivelin.CyGUI.Drawing
 		/// <summary>
 		/// LineStyle
 		/// </summary>
-		[AssignableProperty( typeof(ResourceHelper), "strLineStyle", AssignablePropertyType.System)]
+		[AssignableProperty( typeof(ResourceHelper), "strLineStyle", AssignablePropertyType.AssignableDataValue)]
 		public Brivelin.CyGUI.Drawing.LineStyle LineStyle
 		{
 			get
@@ -143,7 +143,7 @@ namespace Brivelin.CyGUI.Drawing
 		/// <summary>
 		/// PenStyle
 		/// </summary>
-		[AssignableProperty( typeof(ResourceHelper), "strPenStyle", AssignablePropertyType.System)]
+		[AssignableProperty( typeof(ResourceHelper), "strPenStyle", AssignablePropertyType.AssignableDataValue)]
 		public Brivelin.CyGUI.Drawing.PenStyle PenStyle
 		{
 			get
@@ -158,7 +158,7 @@ namespace Brivelin.CyGUI.Drawing
 		/// <summary>
 		/// LineColor
 		/// </summary>
-		[AssignableProperty( typeof(ResourceHelper), "strColor", AssignablePropertyType.System)]
+		[AssignableProperty( typeof(ResourceHelper), "strColor", AssignablePropertyType.AssignableDataValue)]
 		public Color LineColor
 		{
 			get
@@ -173,7 +173,7 @@ namespace Brivelin.CyGUI.Drawing
 		/// <summary>
 		/// LineWidth
 		/// </summary>
-		[AssignableProperty( typeof(ResourceHelper), "strLineWidth", AssignablePropertyType.System)]
+		[AssignableProperty( typeof(ResourceHelper), "strLineWidth", AssignablePropertyType.AssignableDataValue)]
 		public float Width
 		{
 			get
@@ -193,7 +193,7 @@ namespace Brivelin.CyGUI.Drawing
 		/// <summary>
 		/// FillProperties
 		/// </summary>
-		[AssignableProperty( typeof(ResourceHelper), "strFillProperties", AssignablePropertyType.SubObject)]
+		[AssignableProperty( typeof(ResourceHelper), "strFillProperties", AssignablePropertyType.AssignableDataObject)]
 		public FillProperties FillProperties
 		{
 			get

@@ -12,7 +12,7 @@ namespace Brivelin.CyGUI.Drawing
 	/// <see cref="System.Collections.ICollection "/>
 	/// <see cref="System.Collections.IEnumerable "/>
 	[Serializable()]
-	public class TextVariableList : ITextVariableList
+	public class TextVariableList : ITextVariableList, IList
 	{
 		/// <summary>
 		/// Shared backing store for the items, the count and the uniqueness flag. Several list
@@ -122,7 +122,7 @@ namespace Brivelin.CyGUI.Drawing
 		/// replacement through the indexer keeps the count the same, so it is not detected.
 		/// </summary>
 		[Serializable()]
-		private sealed class Enumerator : ITextVariableEnumerator
+		private sealed class Enumerator : ITextVariableEnumerator, IEnumerator
 		{
 			private readonly Data _data;
 			private int _count;

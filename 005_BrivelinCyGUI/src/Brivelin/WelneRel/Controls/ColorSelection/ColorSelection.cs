@@ -503,7 +503,7 @@ namespace Brivelin.CyGUI.Controls.ColorSelection
 			// The menu is built here but only attached to the favourites list while one of its
 			// items is selected, see HandleColorChanged.
 			MenuItem addColor = this.knownColorIndexMenu.MenuItems.Add(
-				Brivelin.WelneRel.ResourceHelper.GetString("cmidUseNewColor"), 
+				Brivelin.CyGUI.ResourceHelper.GetString("cmidUseNewColor"), 
 				new EventHandler(HandleUseColorFromMenu));
 		}
 

@@ -1,4 +1,4 @@
-namespace A {
+namespace Brivelin.CyGUI.Drawing {
 
 using System.ComponentModel;
 using System.Drawing;
@@ -8,7 +8,7 @@ using Brivelin.CyGUI.Drawing;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 
-internal class AQ : UserControl {
+public class FillPropertiesCtrl : UserControl {
   
   private Infragistics.Win.Misc.UltraGroupBox fillStyleGroupBox;
   private Infragistics.Win.Misc.UltraGroupBox colorGroupBox;
@@ -34,7 +34,7 @@ internal class AQ : UserControl {
   private Brivelin.CyGUI.Drawing.CustomHatches.CustomHatchSelector customHatchSelector;
   private Brivelin.CyGUI.Drawing.CustomHatches.CustomHatchDatabase customHatchDatabase;
 
-  public AQ() {
+  public FillPropertiesCtrl() {
 
     // The hatch database is taken from DrawUtil before the designer code builds the controls.
     this.customHatchDatabase = DrawUtil.CHatchDatabase;
@@ -61,7 +61,7 @@ internal class AQ : UserControl {
     Infragistics.Win.ValueListItem valueListItem4 = new Infragistics.Win.ValueListItem();
     Infragistics.Win.ValueListItem valueListItem5 = new Infragistics.Win.ValueListItem();
     Infragistics.Win.ValueListItem valueListItem6 = new Infragistics.Win.ValueListItem();
-    ComponentResourceManager resources = new ComponentResourceManager(typeof(AQ));
+    ComponentResourceManager resources = new ComponentResourceManager(typeof(FillPropertiesCtrl));
     this.components = new System.ComponentModel.Container();
     this.fillStyleGroupBox = new Infragistics.Win.Misc.UltraGroupBox();
     this.fillStyleOptionSet = new Infragistics.Win.UltraWinEditors.UltraOptionSet();
