@@ -288,9 +288,10 @@ namespace Brivelin.CyGUI.Controls
             }
 
             Unit unit = this.GetUnit();
-            if (this.roundValue)
+            if (this.roundValue && Math.Abs(shown) < 1e15)
             {
-                shown = Math.Round(shown, this.GetDecimals(unit));
+                // Rounded as typed in decimal, half away from zero: 12.345 gives 12.35.
+                shown = (double)Math.Round((decimal)shown, Math.Min(this.GetDecimals(unit), 28), MidpointRounding.AwayFromZero);
             }
             result = (unit != null && unit.Descriptions.Count > 0) ? unit.GetDefaultValue(shown) : shown;
             return true;
