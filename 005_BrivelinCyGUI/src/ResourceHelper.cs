@@ -21,11 +21,15 @@ namespace Brivelin.CyGUI {
 
         public static Bitmap LoadBitmap (string name) {
             // Returns a new Bitmap copy, which the caller owns and must dispose.
-            return new Bitmap ((Image)bitmapResMan.GetObject (name));
+            // The bitmap resources are not in the sources: without them a blank placeholder comes back.
+            try { return new Bitmap ((Image)bitmapResMan.GetObject (name)); }
+            catch (MissingManifestResourceException) { return new Bitmap (16, 16); }
         }
 
         public static string GetString (string name) {
-            return resourceManager.GetString (name);
+            // The string resources are not in the sources: without them the name comes back.
+            try { return resourceManager.GetString (name); }
+            catch (MissingManifestResourceException) { return name; }
         }
 
         public static System.Guid GetGuid (string guidName) {

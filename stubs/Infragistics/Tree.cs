@@ -44,6 +44,7 @@ namespace Infragistics.Win.UltraWinTree
             set { if (value && TreeView != null) TreeView.SelectedNode = this; }
         }
         public bool Expanded { get { return IsExpanded; } set { if (value) Expand(); else Collapse(); } }
+        public void CollapseAll() { Collapse(false); }
         public bool Enabled { get; set; } = true;
         public CheckState CheckedState { get { return Checked ? CheckState.Checked : CheckState.Unchecked; } set { Checked = value == CheckState.Checked; } }
         public Override Override

@@ -825,7 +825,7 @@ namespace Brivelin.CyGUI.Base
 					((System.Byte)(200)));
 				appearance115.BackGradientAlignment = Infragistics.Win.GradientAlignment.Form;
 				appearance115.BackGradientStyle = Infragistics.Win.GradientStyle.ForwardDiagonal;
-				appearance115.Image = ResourceHelper.LoadBitmap("btnApply.View.bmp");
+				appearance115.Image = Brivelin.CyGUI.ResourceHelper.LoadBitmap("btnApply.View.bmp");
 				appearance115.ImageHAlign = Infragistics.Win.HAlign.Center;
 				appearance115.ImageVAlign = Infragistics.Win.VAlign.Middle;
 				this.btnApply.Appearance = appearance115;
@@ -859,7 +859,7 @@ namespace Brivelin.CyGUI.Base
 					((System.Byte)(200)));
 				appearance116.BackGradientAlignment = Infragistics.Win.GradientAlignment.Form;
 				appearance116.BackGradientStyle = Infragistics.Win.GradientStyle.ForwardDiagonal;
-				appearance116.Image = ResourceHelper.LoadBitmap("btnHistory.View.bmp");
+				appearance116.Image = Brivelin.CyGUI.ResourceHelper.LoadBitmap("btnHistory.View.bmp");
 				appearance116.ImageHAlign = Infragistics.Win.HAlign.Center;
 				appearance116.ImageVAlign = Infragistics.Win.VAlign.Middle;
 				this.btnDefault.Appearance = appearance116;
@@ -891,7 +891,7 @@ namespace Brivelin.CyGUI.Base
 					((System.Byte)(200)));
 				appearance117.BackGradientAlignment = Infragistics.Win.GradientAlignment.Form;
 				appearance117.BackGradientStyle = Infragistics.Win.GradientStyle.ForwardDiagonal;
-				appearance117.Image = ResourceHelper.LoadBitmap("btnHelp.View.bmp");
+				appearance117.Image = Brivelin.CyGUI.ResourceHelper.LoadBitmap("btnHelp.View.bmp");
 				appearance117.ImageHAlign = Infragistics.Win.HAlign.Center;
 				appearance117.ImageVAlign = Infragistics.Win.VAlign.Middle;
 				this.btnHelp.Appearance = appearance117;
@@ -934,7 +934,7 @@ namespace Brivelin.CyGUI.Base
 				// the bottom of the group when the dialog is resized.
 				this.picSizableArrow.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left)));
 				this.picSizableArrow.Appearance = appearance106;
-				this.picSizableArrow.Image = ResourceHelper.LoadBitmap("UltraPictureBox2.Arrow.View.bmp");
+				this.picSizableArrow.Image = Brivelin.CyGUI.ResourceHelper.LoadBitmap("UltraPictureBox2.Arrow.View.bmp");
 				this.picSizableArrow.ImageTransparentColor = System.Drawing.Color.Magenta;
 				this.picSizableArrow.Location = new System.Drawing.Point(left, top);
 				this.picSizableArrow.Name = "picSizableArrow";
@@ -961,7 +961,7 @@ namespace Brivelin.CyGUI.Base
 					((System.Byte)(200)));
 				appearance5.BackGradientAlignment = Infragistics.Win.GradientAlignment.Form;
 				appearance5.BackGradientStyle = Infragistics.Win.GradientStyle.ForwardDiagonal;
-				appearance5.Image = ResourceHelper.LoadBitmap("btnPresetSave.View.bmp");
+				appearance5.Image = Brivelin.CyGUI.ResourceHelper.LoadBitmap("btnPresetSave.View.bmp");
 				appearance5.ImageHAlign = Infragistics.Win.HAlign.Center;
 				appearance5.ImageVAlign = Infragistics.Win.VAlign.Middle;
 				this.btnPresetSave.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left)));
@@ -995,7 +995,7 @@ namespace Brivelin.CyGUI.Base
 					((System.Byte)(200)));
 				appearance4.BackGradientAlignment = Infragistics.Win.GradientAlignment.Form;
 				appearance4.BackGradientStyle = Infragistics.Win.GradientStyle.ForwardDiagonal;
-				appearance4.Image = ResourceHelper.LoadBitmap("btnPresetOpen.View.bmp");
+				appearance4.Image = Brivelin.CyGUI.ResourceHelper.LoadBitmap("btnPresetOpen.View.bmp");
 				appearance4.ImageHAlign = Infragistics.Win.HAlign.Center;
 				appearance4.ImageVAlign = Infragistics.Win.VAlign.Middle;
 				this.btnPresetOpen.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left)));
@@ -1029,7 +1029,7 @@ namespace Brivelin.CyGUI.Base
 					((System.Byte)(200)));
 				appearance2.BackGradientAlignment = Infragistics.Win.GradientAlignment.Form;
 				appearance2.BackGradientStyle = Infragistics.Win.GradientStyle.ForwardDiagonal;
-				appearance2.Image = ResourceHelper.LoadBitmap("btnPresetNew.View.bmp");
+				appearance2.Image = Brivelin.CyGUI.ResourceHelper.LoadBitmap("btnPresetNew.View.bmp");
 				appearance2.ImageHAlign = Infragistics.Win.HAlign.Center;
 				appearance2.ImageVAlign = Infragistics.Win.VAlign.Middle;
 				this.btnPresetNew.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left)));
@@ -1063,7 +1063,7 @@ namespace Brivelin.CyGUI.Base
 					((System.Byte)(200)));
 				appearance232.BackGradientAlignment = Infragistics.Win.GradientAlignment.Form;
 				appearance232.BackGradientStyle = Infragistics.Win.GradientStyle.ForwardDiagonal;
-				appearance232.Image = ResourceHelper.LoadBitmap("btnPreview3D.View.bmp");
+				appearance232.Image = Brivelin.CyGUI.ResourceHelper.LoadBitmap("btnPreview3D.View.bmp");
 				appearance232.ImageHAlign = Infragistics.Win.HAlign.Center;
 				appearance232.ImageVAlign = Infragistics.Win.VAlign.Middle;
 				this.btnPreview3D.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left)));
@@ -1097,7 +1097,7 @@ namespace Brivelin.CyGUI.Base
 					((System.Byte)(200)));
 				appearance130.BackGradientAlignment = Infragistics.Win.GradientAlignment.Form;
 				appearance130.BackGradientStyle = Infragistics.Win.GradientStyle.ForwardDiagonal;
-				appearance130.Image = ResourceHelper.LoadBitmap("btnMore.View.bmp");
+				appearance130.Image = Brivelin.CyGUI.ResourceHelper.LoadBitmap("btnMore.View.bmp");
 				appearance130.ImageHAlign = Infragistics.Win.HAlign.Center;
 				appearance130.ImageVAlign = Infragistics.Win.VAlign.Middle;
 				this.btnOptions.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left)));

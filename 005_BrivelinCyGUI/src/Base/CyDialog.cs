@@ -213,7 +213,7 @@ namespace Brivelin.CyGUI.Base
 			{
 				case UpdateDialogDataResult.DataValidated:
 					{
-						m_dialogData.UpdateValues(e);
+						m_dialogData.InvokeEvent(DialogDataEventType.UpdateDialog, null, e);
 						break;
 					}
 				case UpdateDialogDataResult.DataInvalid:
@@ -257,9 +257,9 @@ namespace Brivelin.CyGUI.Base
 				// A customized title, if set, overrides the data object's title.
 				if (CustomizedDialogTitle != null)
 					this.Text = CustomizedDialogTitle;
-				m_initDialogArgs = new CyInitDialogEventArgs(m_dialogData);
-				this.OnInitDialog(m_initDialogArgs);
-				m_finishDialogArgs = new CyFinishDialogEventArgs(m_dialogData, DialogResult.Cancel);
+				initDialogEventArgs = new CyInitDialogEventArgs(m_dialogData);
+				this.OnInitDialog(initDialogEventArgs);
+				finishDialogEventArgs = new CyFinishDialogEventArgs(m_dialogData, DialogResult.Cancel);
 
 				if (m_dialogData != null)
 				{
@@ -315,7 +315,7 @@ namespace Brivelin.CyGUI.Base
 					GlobalConfig.UserConfig.SuppressPersistence = true;
 
 					CyDialogDefaultsEventArgs defaultsArgs = new CyDialogDefaultsEventArgs();
-					String defaultsCatName = m_dialogData.GetCategoryName(CyConfigCategoryType.Defaults);
+					String defaultsCatName = m_dialogData.GetCategoryName(CyConfigCategoryType.DefaultDialogData);
 					// The second indexer argument is passed as true for the defaults category.
 					defaultsArgs.ConfigCategory = GlobalConfig.Categories[defaultsCatName, true];
 					defaultsProvider.WriteDefaults(defaultsArgs);
@@ -385,7 +385,7 @@ namespace Brivelin.CyGUI.Base
 					// control. On close the control is detached again from the provider.
 					previewProvider.Preview3D = previewWindow.PreviewControl;
 					previewProvider.CreatePreviewObject();
-					previewWindow.m_dialogData = previewProvider;
+					previewWindow.DesignTimePreview = previewProvider;
 				}
 				previewWindow.Slide();
 			}
@@ -520,9 +520,9 @@ namespace Brivelin.CyGUI.Base
 				this.Text = m_dialogData.DialogTitle;
 			if (CustomizedDialogTitle != null)
 				this.Text = CustomizedDialogTitle;
-			m_initDialogArgs = new CyInitDialogEventArgs(m_dialogData);
-			this.OnInitDialog(m_initDialogArgs);
-			m_finishDialogArgs = new CyFinishDialogEventArgs(m_dialogData, DialogResult.Cancel);
+			initDialogEventArgs = new CyInitDialogEventArgs(m_dialogData);
+			this.OnInitDialog(initDialogEventArgs);
+			finishDialogEventArgs = new CyFinishDialogEventArgs(m_dialogData, DialogResult.Cancel);
 
 			if (m_dialogData != null)
 			{
@@ -543,7 +543,7 @@ namespace Brivelin.CyGUI.Base
 			if (result == DialogResult.OK && dataObject != null)
 			{
 				dataObject.CopyValuesFrom(m_dialogData);
-				dataObject.UpdateValues();
+				dataObject.OnFireUpdateDialog();
 			}
 
 			this.RemoveDialogHostObject();
@@ -583,9 +583,9 @@ namespace Brivelin.CyGUI.Base
 				this.Text = m_dialogData.DialogTitle;
 			if (CustomizedDialogTitle != null)
 				this.Text = CustomizedDialogTitle;
-			m_initDialogArgs = new CyInitDialogEventArgs(m_dialogData);
-			this.OnInitDialog(m_initDialogArgs);
-			m_finishDialogArgs = new CyFinishDialogEventArgs(m_dialogData, DialogResult.Cancel);
+			initDialogEventArgs = new CyInitDialogEventArgs(m_dialogData);
+			this.OnInitDialog(initDialogEventArgs);
+			finishDialogEventArgs = new CyFinishDialogEventArgs(m_dialogData, DialogResult.Cancel);
 
 			if (m_dialogData != null)
 			{
@@ -607,12 +607,21 @@ namespace Brivelin.CyGUI.Base
 				// is resumed in the same state it had.
 				bool suspendPersistance = dialogObject.InitializeUpdate();
 				bool success = dialogObject.ApplyDataToObject(m_dialogData, null);
-				m_dialogData.UpdateValues(dialogObject);
+				m_dialogData.OnFireUpdateDialog((object)dialogObject);
 				dialogObject.FinalizeUpdate(suspendPersistance);
 			}
 
 			this.RemoveDialogHostObject();
 			return result;
+		}
+
+		/// <summary>
+		/// Lets go of the edited data once the dialog is closed, so the closed dialog holds no
+		/// reference to the host object behind it.
+		/// </summary>
+		protected void RemoveDialogHostObject()
+		{
+			m_dialogData = null;
 		}
 
 		#endregion Dialog-Support
@@ -636,7 +645,7 @@ namespace Brivelin.CyGUI.Base
 					// apply keeps Apply enabled.
 					m_dialogData.Changing = false;
 					m_dialogData.Changed = false;
-					m_dialogData.UpdateValues(dialogHost);
+					m_dialogData.OnFireUpdateDialog((object)dialogHost);
 				}
 				if (updateHost)
 					dialogHost.FinalizeUpdate(suspendPersistance);

@@ -21,6 +21,7 @@ namespace Brivelin.CyGUI.Base
 		private Splitter splLeft;
 		private CyPageHeader pghdChild;
 		private CyPageNode oldPageNode;
+		private bool setChangingSelection;
 		
 		public CyDialogList()
 		{
@@ -167,7 +168,7 @@ namespace Brivelin.CyGUI.Base
 					setChangingSelection = true;
 					this.lstb.ClearSelection();
 					if(value != null)
-						this.lstb.SelectItem(value.ListItem);
+						this.lstb.SelectItem(value.CListNode);
 					setChangingSelection = false;
 				}
 			}
@@ -355,14 +356,14 @@ namespace Brivelin.CyGUI.Base
 			// The item goes in at pageNode.Index, not listIndex, so an Index of -1 is passed
 			// through unchanged.
 			items.Insert(pageNode.Index, item);
-			pageNode.ListItem = item;
+			pageNode.CListNode = item;
 
 			// The table maps list items to nodes; SelectedPageNode and GetPageNodeAt depend on
 			// this entry.
-			this.pageNodeTable[pageNode.ListItem] = pageNode;
+			this.pageNodeTable[pageNode.CListNode] = pageNode;
 
 			if(pageNode.IsShared == true)
-				pageNode.SharedPageInstance = (CyDialogPage) CreateSharedPageInstance(pageNode.SharedPageType);
+				pageNode.CDialogPage = GetSharedDialogPage(pageNode.SharedPageType);
 
 			pageNode.DialogPage.PageTabOut += new CyPageTabOutHandler(this.OnPageTabOut);
 
@@ -370,12 +371,12 @@ namespace Brivelin.CyGUI.Base
 
 		internal override void UnregisterPage(CyPageNode pageNode)
 		{
-			this.pageNodeTable.Remove(pageNode.ListItem);
+			this.pageNodeTable.Remove(pageNode.CListNode);
 
-			if(pageNode.ListItem.ListBar != null)
-				pageNode.ListItem.ListBar.Items.Remove(pageNode.ListItem);
+			if(pageNode.CListNode.ListBar != null)
+				pageNode.CListNode.ListBar.Items.Remove(pageNode.CListNode);
 
-			pageNode.ListItem = null;
+			pageNode.CListNode = null;
 			
 			// Removing a new delegate instance works because delegates with the same target and
 			// method compare equal.
@@ -448,7 +449,7 @@ namespace Brivelin.CyGUI.Base
 				if(spi.PreInitialized == true)
 				{
 					spi.PostInitialize();
-					newPageNode.DialogPage.OnInitializeDialogData(this.ParentPageDialog.DataObjects);
+					newPageNode.DialogPage.OnInitDialog(this.ParentPageDialog.initDialogEventArgs);
 				}
 			}
 
@@ -466,8 +467,8 @@ namespace Brivelin.CyGUI.Base
 			this.setChangingSelection = true;
 			if(newPageNode != null)
 			{
-				if(this.lstb.Items.Contains(newPageNode.ListItem))
-					this.lstb.SelectItem(newPageNode.ListItem);
+				if(this.lstb.Items.Contains(newPageNode.CListNode))
+					this.lstb.SelectItem(newPageNode.CListNode);
 				else
 					this.lstb.ClearSelection();
 			}
@@ -529,7 +530,7 @@ namespace Brivelin.CyGUI.Base
 		{
 			ArrayList pns = new ArrayList();
 
-			foreach(CyPageNode pn in this.RootPageNode.PageNodes)
+			foreach(CyPageNode pn in this.rootPage.PageNodes)
 				this.FlattenPageNodeTree(pn, pns);
 
 			CyPageNode[] nodes = new CyPageNode[pns.Count];
@@ -588,7 +589,7 @@ namespace Brivelin.CyGUI.Base
 			UpdateSplitterPosition();
 
 			if(this.ParentPageDialog != null)
-				this.ParentPageDialog.OnDialogPageContainerVisibleChanged();
+				this.ParentPageDialog.AdjustDialogSize();
 		}
 
 		/// <summary>

@@ -118,10 +118,10 @@ namespace Brivelin.CyGUI.Base
 					{
 						// On unbinding, this page's own child collection is removed from the old
 						// node, so PageNodes falls back to the page-local collection again.
-						oldPageNode.PageNodes.Remove(paPageNodes);
+						foreach (CyPageNode pageNode in paPageNodes) { if (oldPageNode.PageNodes.Contains(pageNode)) oldPageNode.PageNodes.Remove(pageNode); }
 					}
 				}
-				if (oldPageNode == null || oldPageNode.DynamicPageNodes)
+				if (oldPageNode == null || oldPageNode.isDynamicallyAdded)
 				{
 					// Shared pages never copy their child nodes onto the assigned node, even when
 					// it is the first or a dynamic one.
@@ -341,20 +341,20 @@ namespace Brivelin.CyGUI.Base
 				isChecked = value;
 				// Only writes the check state when it differs, so the tree's check-changed
 				// notification is not raised again for a state it already has.
-				if (paPageNode != null && paPageNode.Node != null)
+				if (paPageNode != null && paPageNode.CTreeNode != null)
 				{
 					if (isChecked)
 					{
-						if (paPageNode.Node.CheckedState != CheckState.Checked)
+						if (paPageNode.CTreeNode.CheckedState != CheckState.Checked)
 						{
-							paPageNode.Node.CheckedState = CheckState.Checked;
+							paPageNode.CTreeNode.CheckedState = CheckState.Checked;
 						}
 					}
 					else
 					{
-						if (paPageNode.Node.CheckedState != CheckState.Unchecked)
+						if (paPageNode.CTreeNode.CheckedState != CheckState.Unchecked)
 						{
-							paPageNode.Node.CheckedState = CheckState.Unchecked;
+							paPageNode.CTreeNode.CheckedState = CheckState.Unchecked;
 						}
 					}
 				}
@@ -366,6 +366,21 @@ namespace Brivelin.CyGUI.Base
 			get
 			{
 				return paDialogData;
+			}
+		}
+
+		/// <summary>
+		/// True once this page's data has been applied to its parent object.
+		/// </summary>
+		internal Boolean IsDataObjectInitialized
+		{
+			get
+			{
+				return isDataObjectInitialized;
+			}
+			set
+			{
+				isDataObjectInitialized = value;
 			}
 		}
 
@@ -577,7 +592,7 @@ namespace Brivelin.CyGUI.Base
 			switch (result)
 			{
 				case UpdateDialogDataResult.DataValidated:
-					paDialogData.On_DialogChanged(e);
+					paDialogData.InvokeEvent(DialogDataEventType.UpdateDialog, null, e);
 					break;
 				case UpdateDialogDataResult.DataInvalid:
 					paDialogData.Validated = false;
@@ -775,7 +790,7 @@ namespace Brivelin.CyGUI.Base
 		{
 			if (sender != null && sender.ParentPageDialog != null)
 			{
-				sender.ParentPageDialog.OnPageActivatedImpl(this, sender, psea);
+				sender.ParentPageDialog.SetSelectionChanged(this, sender, psea);
 			}
 		}
 
@@ -915,7 +930,8 @@ namespace Brivelin.CyGUI.Base
 				{
 					paDialogData.Changing = false;
 					paDialogData.Changed = false;
-					paDialogData.On_DialogApplied(dialogObject);
+					paDialogData.OnFireUpdateDialog((object)dialogObject);
+					isDataObjectInitialized = true;
 				}
 				if (useInitializeUpdate)
 				{
@@ -959,7 +975,7 @@ namespace Brivelin.CyGUI.Base
 				catch
 				{
 				}
-				String categoryName = paDialogData.GetCategoryName(CyConfigCategoryType.Default);
+				String categoryName = paDialogData.GetCategoryName(CyConfigCategoryType.DefaultDialogData);
 				// The default category is looked up by the data's own category name; the second
 				// argument being true appears to request creation if the category is missing.
 				e.ConfigCategory = GlobalConfig.Categories[categoryName, true];
@@ -1005,7 +1021,7 @@ namespace Brivelin.CyGUI.Base
 					PreviewToolWindow childForm = previewProvider.Preview3D.ParentForm as PreviewToolWindow;
 					if (childForm != null)
 					{
-						childForm.ParentDialogData = previewProvider;
+						childForm.DesignTimePreview = previewProvider;
 					}
 				}
 			}
@@ -1062,7 +1078,7 @@ namespace Brivelin.CyGUI.Base
 				{
 					// UI refresh reshows the selected page through the owning dialog; nothing
 					// happens until the page sits in a container with a parent dialog.
-					PageContainer.ParentPageDialog.ShowSelectedPage();
+					PageContainer.ParentPageDialog.UpdateButtonStates();
 				}
 			}
 		}
@@ -1094,6 +1110,7 @@ namespace Brivelin.CyGUI.Base
 
 		protected Boolean isCheckable;
 		private Boolean isChecked;
+		private Boolean isDataObjectInitialized;
 
 		protected Control initiallyFocusedControl;
 

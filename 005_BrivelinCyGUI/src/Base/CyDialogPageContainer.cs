@@ -207,6 +207,7 @@ namespace Brivelin.CyGUI.Base
 		/// <param name="node"></param>
 		internal virtual void InitPageSystem(CyPageNode parent, CyPageNode node)
 		{
+			AddNewPage(parent, node);
 		}
 
 
@@ -224,6 +225,49 @@ namespace Brivelin.CyGUI.Base
 		internal virtual void InternalAddChild(CyPageNode thisNode, CyPageNode pageNode) { }
 		internal virtual void InternalRemoveChild(CyPageNode pageNode) { }
 		internal virtual void ShowFirstPage() { }
+
+		/// <summary>
+		/// Shows a node that joins the page tree: a tree node or list item is made under its
+		/// parent when the parent is the root or is shown itself; otherwise the node is shown
+		/// later, together with its parent.
+		/// </summary>
+		internal void AddNewPage(CyPageNode parentNode, CyPageNode pageNode)
+		{
+			if (parentNode == rootPage || parentNode.CTreeNode != null) {
+				CreateTreeNodeImpl(parentNode, pageNode);
+			}
+			if (parentNode == rootPage || parentNode.CListNode != null) {
+				CreateListNodeImpl(parentNode, pageNode);
+			}
+		}
+
+		internal void RemovePage(CyPageNode pageNode)
+		{
+			ReleaseChildNode(pageNode);
+		}
+
+		internal void CreateTreeNodeImpl(CyPageNode parentNode, CyPageNode pageNode)
+		{
+			InternalAddChild(parentNode, pageNode);
+		}
+
+		internal void CreateListNodeImpl(CyPageNode parentNode, CyPageNode pageNode)
+		{
+			RegisterPage(parentNode, pageNode);
+		}
+
+		/// <summary>
+		/// Takes the node's tree node or list item away; its children follow through the node.
+		/// </summary>
+		internal void ReleaseChildNode(CyPageNode pageNode)
+		{
+			if (pageNode.CTreeNode != null) {
+				InternalRemoveChild(pageNode);
+			}
+			if (pageNode.CListNode != null) {
+				UnregisterPage(pageNode);
+			}
+		}
 		internal virtual void CalculateDialogExtent() { }
 		internal virtual void AdjustLayout() { }
 		internal virtual void ResizeLayout() { }
@@ -409,7 +453,7 @@ namespace Brivelin.CyGUI.Base
 			// The parent dialog is asked to update for the new page before the handlers run, so
 			// handlers see the updated dialog.
 			if (ParentPageDialog != null) {
-				ParentPageDialog.OnDialogUpdateRequest(
+				ParentPageDialog.SetPageSelectionChanged(
 					new CyDialogUpdateEventArgs(psea.NewPageNode)
 				);
 			}

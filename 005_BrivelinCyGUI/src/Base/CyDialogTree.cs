@@ -44,6 +44,8 @@ namespace Brivelin.CyGUI.Base {
 			autoNavigate = false;		// whether auto navigation is currently on or off
 		private CyPageHeader
 			pageHeader;					// The title area above the page
+		private bool
+			isHandlingSelectionChange;	// set while the tree selection is changed from code
 
 		#endregion // Private data
 
@@ -96,7 +98,7 @@ namespace Brivelin.CyGUI.Base {
 				if (!DoSelectPage( newPageNode ) ) {
 					isHandlingSelectionChange = true;
 					tree.SelectedNodes.Clear();
-					if (value != null) value.TreeNode.Selected = true;
+					if (value != null) value.CTreeNode.Selected = true;
 					isHandlingSelectionChange = false;
 				}
 			}
@@ -178,7 +180,7 @@ namespace Brivelin.CyGUI.Base {
 					ImageList = null;
 					UpdateNodeImages();
 				} else {
-					if (SelectedPageNode != null) CollapseSibling(SelectedPageNode.TreeNode);
+					if (SelectedPageNode != null) CollapseSibling(SelectedPageNode.CTreeNode);
 					UpdateNodeImages();
 					ShowLines = false;
 					ShowRootLines = false;
@@ -241,9 +243,9 @@ namespace Brivelin.CyGUI.Base {
 					// In auto navigation a node with children never becomes the page; the first
 					// leaf below it is selected instead, and that selection re-enters this method
 					// through the tree's select event.
-					if (newPageNode.TreeNode.Nodes.Count > 0) {
-						newPageNode = GetLeafPageNode( newPageNode.TreeNode ); 
-						SelectTreeNode(newPageNode.TreeNode);
+					if (newPageNode.CTreeNode.Nodes.Count > 0) {
+						newPageNode = GetLeafPageNode( newPageNode.CTreeNode ); 
+						SelectTreeNode(newPageNode.CTreeNode);
 						return true;
 					}
 				}
@@ -268,7 +270,7 @@ namespace Brivelin.CyGUI.Base {
 					if(si.PreInitialized)
 					{
 						si.PostInitialize();
-						newPageNode.DialogPage.DoSetPropertiess(this.ParentPageDialog.Table);
+						newPageNode.DialogPage.OnInitDialog(this.ParentPageDialog.initDialogEventArgs);
 					}
 				}
 			}
@@ -283,10 +285,10 @@ namespace Brivelin.CyGUI.Base {
 			// Guards the tree's before-select handler so setting the selection here does not
 			// re-enter this method.
 			this.isHandlingSelectionChange = true;
-			if (newPageNode != null && newPageNode.TreeNode != null) {
-				if (!newPageNode.TreeNode.Selected) {
+			if (newPageNode != null && newPageNode.CTreeNode != null) {
+				if (!newPageNode.CTreeNode.Selected) {
 					tree.SelectedNodes.Clear();
-					newPageNode.TreeNode.Selected = true;
+					newPageNode.CTreeNode.Selected = true;
 				}
 			}
 			this.isHandlingSelectionChange = false;
@@ -356,7 +358,7 @@ namespace Brivelin.CyGUI.Base {
 		/// </summary>
 		protected virtual CyPageNode[] GetOrderedPageNodes() {
 			ArrayList orderedPageNodes = new ArrayList();
-			foreach (CyPageNode pageNode in RootPageNode.PageNodes) {
+			foreach (CyPageNode pageNode in rootPage.PageNodes) {
 				GetOrderedPageNodesLocal( pageNode, orderedPageNodes );
 			}
 			CyPageNode[] result = new CyPageNode[orderedPageNodes.Count];
@@ -531,13 +533,13 @@ namespace Brivelin.CyGUI.Base {
 			int childIndex = pageNode.Index;
 
 			TreeNodesCollection backingNodes;
-			if (thisNode == RootPageNode) {
+			if (thisNode == rootPage) {
 				if (tree == null) return; // shouldn't need this
 				backingNodes = tree.Nodes;
 			}
 			else {
-				if (thisNode.TreeNode == null) return; // shouldn't need this
-				backingNodes = thisNode.TreeNode.Nodes;
+				if (thisNode.CTreeNode == null) return; // shouldn't need this
+				backingNodes = thisNode.CTreeNode.Nodes;
 			}
 
 			if (childIndex == -1) {
@@ -550,14 +552,14 @@ namespace Brivelin.CyGUI.Base {
 				childNode.CheckedState = (pageNode.DialogPage.IsChecked ? CheckState.Checked : CheckState.Unchecked);
 			}
 			backingNodes.Insert( childIndex, childNode );
-			pageNode.TreeNode = childNode;
-			pageNodeTable[pageNode.TreeNode] = pageNode;
+			pageNode.CTreeNode = childNode;
+			pageNodeTable[pageNode.CTreeNode] = pageNode;
 			// Shared nodes get their page from the shared-page pool after the tree node is
 			// registered.
 			if (pageNode.IsShared) {
-				pageNode.DialogPage = (CyDialogPage)AddSharedPageFor( pageNode.SharedPageType );
+				pageNode.CDialogPage = GetSharedDialogPage( pageNode.SharedPageType );
 			}
-			pageNode.DialogPage.TabbedOut += new CyPageTabOutHandler(HandlePageTabbedOut);
+			pageNode.DialogPage.PageTabOut += new CyPageTabOutHandler(HandlePageTabbedOut);
 		} // InternalAddChild
 
 		/// <summary>
@@ -581,11 +583,11 @@ namespace Brivelin.CyGUI.Base {
 		/// so a removed page no longer moves focus in this tree.
 		/// </summary>
 		internal override void InternalRemoveChild(CyPageNode pageNode) {
-			pageNodeTable.Remove( pageNode.TreeNode );
-			if (pageNode.TreeNode.Control != null)
-				RemoveFromBackingNodesLocal( pageNode.TreeNode, pageNode.TreeNode.Control.Nodes );
-			pageNode.TreeNode = null;
-			pageNode.DialogPage.TabbedOut -= new CyPageTabOutHandler(HandlePageTabbedOut);
+			pageNodeTable.Remove( pageNode.CTreeNode );
+			if (pageNode.CTreeNode.Control != null)
+				RemoveFromBackingNodesLocal( pageNode.CTreeNode, pageNode.CTreeNode.Control.Nodes );
+			pageNode.CTreeNode = null;
+			pageNode.DialogPage.PageTabOut -= new CyPageTabOutHandler(HandlePageTabbedOut);
 		} // InternalRemoveChild
 
 		/// <summary>
@@ -675,7 +677,7 @@ namespace Brivelin.CyGUI.Base {
 			CyPageNode thisPageNode = pageNodeTable[e.TreeNode] as CyPageNode;
 
 			if (thisPageNode != null) 
-				thisPageNode.IsExpanded = true;
+				thisPageNode.CExpanded = true;
 			
 
 			// Icons are updated here directly because expanding does not call UpdateNodeImages.
@@ -690,7 +692,7 @@ namespace Brivelin.CyGUI.Base {
 			CyPageNode node = pageNodeTable[e.TreeNode] as CyPageNode ;
 			if(node == null) return;
 			
-			node.IsExpanded = false;
+			node.CExpanded = false;
 
 
 			if (AutoNavigate) {
@@ -712,7 +714,7 @@ namespace Brivelin.CyGUI.Base {
 			base.OnControlAdded (e);
 			if (e.Control is CyDialogPage) {
 				CyDialogPage newPage = (CyDialogPage)e.Control;
-				newPage.ParentContainer = this;
+				newPage.PageContainer = this;
 				ResizePage( newPage );
 			}
 		}
@@ -726,7 +728,7 @@ namespace Brivelin.CyGUI.Base {
 		private void OnCheckChanged(object sender, NodeEventArgs e)
 		{
 			CyPageNode selection = SelectedPageNode;
-			CyPageNode thisPageNode = PageNodes.FindPageNode(e.TreeNode);
+			CyPageNode thisPageNode = PageNodes.SearchNode(e.TreeNode);
 			CyPageSelectionEventArgs args = new CyPageSelectionEventArgs(selection, thisPageNode);
 
 			FirePageCheckedChanged( args );

@@ -190,6 +190,9 @@ namespace Brivelin.CyGUI.Base
 				Color back = isSelected ? ItemColors.SelectedBackground : isFocus ? ItemColors.FocusBackground : ItemColors.Background;
 				Color fore = isSelected ? ItemColors.SelectedText : isFocus ? ItemColors.FocusText : ItemColors.Text;
 				Color border = isSelected ? ItemColors.SelectedBorder : isFocus ? ItemColors.FocusBorder : ItemColors.BorderColor;
+				// An item's own colors, when set, win over the bar's item colors.
+				if (!item.BackColor.IsEmpty) back = item.BackColor;
+				if (!item.ForeColor.IsEmpty) fore = item.ForeColor;
 				ButtonBorderStyle borderStyle = isSelected ? ItemBorderStyles.Selected : isFocus ? ItemBorderStyles.Focus : ItemBorderStyles.Normal;
 				Rectangle r = item.Bounds;
 				using (Brush b = new SolidBrush(back)) e.Graphics.FillRectangle(b, r);

@@ -18,6 +18,8 @@ namespace Brivelin.CyGUI.Base
 		}
 
 		private string text;
+		private Color backColor = Color.Empty;
+		private Color foreColor = Color.Empty;
 		private readonly ImageCollection images = new ImageCollection();
 
 		public CyListBarItem(string text, Image image)
@@ -51,6 +53,20 @@ namespace Brivelin.CyGUI.Base
 		public Image SelectedImage
 		{
 			get { return images.SelectedImage; }
+		}
+
+		/// <summary>The item's own back color; Color.Empty paints with the bar's item colors.</summary>
+		public Color BackColor
+		{
+			get { return backColor; }
+			set { backColor = value; if (ListBar != null) ListBar.Invalidate(); }
+		}
+
+		/// <summary>The item's own text color; Color.Empty paints with the bar's item colors.</summary>
+		public Color ForeColor
+		{
+			get { return foreColor; }
+			set { foreColor = value; if (ListBar != null) ListBar.Invalidate(); }
 		}
 
 		/// <summary>The bar that shows the item, or null.</summary>

@@ -56,52 +56,52 @@ namespace Brivelin.CyGUI.Base
 			// 
 			// dialogList
 			// 
-			this.dialogList.AccessibleDescription = resources.GetString(((string)(StringDecoder.Get(42192))));
-			this.dialogList.AccessibleName = resources.GetString(((string)(StringDecoder.Get(42257))));
-			this.dialogList.Anchor = ((System.Windows.Forms.AnchorStyles)(resources.GetObject(((string)(StringDecoder.Get(42308))))));
-			this.dialogList.AutoScroll = ((bool)(resources.GetObject(((string)(StringDecoder.Get(42343))))));
-			this.dialogList.AutoScrollMargin = ((System.Drawing.Size)(resources.GetObject(((string)(StringDecoder.Get(42386))))));
-			this.dialogList.AutoScrollMinSize = ((System.Drawing.Size)(resources.GetObject(((string)(StringDecoder.Get(42441))))));
-			this.dialogList.BackgroundImage = ((System.Drawing.Image)(resources.GetObject(((string)(StringDecoder.Get(42498))))));
-			this.dialogList.Dock = ((System.Windows.Forms.DockStyle)(resources.GetObject(((string)(StringDecoder.Get(42551))))));
-			this.dialogList.Enabled = ((bool)(resources.GetObject(((string)(StringDecoder.Get(42582))))));
-			this.dialogList.Font = ((System.Drawing.Font)(resources.GetObject(((string)(StringDecoder.Get(42619))))));
+			this.dialogList.AccessibleDescription = resources.GetString(((string)(StringProtection.StringTable.Get(42192))));
+			this.dialogList.AccessibleName = resources.GetString(((string)(StringProtection.StringTable.Get(42257))));
+			this.dialogList.Anchor = ((System.Windows.Forms.AnchorStyles)(resources.GetObject(((string)(StringProtection.StringTable.Get(42308))))));
+			this.dialogList.AutoScroll = ((bool)(resources.GetObject(((string)(StringProtection.StringTable.Get(42343))))));
+			this.dialogList.AutoScrollMargin = ((System.Drawing.Size)(resources.GetObject(((string)(StringProtection.StringTable.Get(42386))))));
+			this.dialogList.AutoScrollMinSize = ((System.Drawing.Size)(resources.GetObject(((string)(StringProtection.StringTable.Get(42441))))));
+			this.dialogList.BackgroundImage = ((System.Drawing.Image)(resources.GetObject(((string)(StringProtection.StringTable.Get(42498))))));
+			this.dialogList.Dock = ((System.Windows.Forms.DockStyle)(resources.GetObject(((string)(StringProtection.StringTable.Get(42551))))));
+			this.dialogList.Enabled = ((bool)(resources.GetObject(((string)(StringProtection.StringTable.Get(42582))))));
+			this.dialogList.Font = ((System.Drawing.Font)(resources.GetObject(((string)(StringProtection.StringTable.Get(42619))))));
 			this.dialogList.ImageList = null;
-			this.dialogList.ImeMode = ((System.Windows.Forms.ImeMode)(resources.GetObject(((string)(StringDecoder.Get(42650))))));
-			this.dialogList.Location = ((System.Drawing.Point)(resources.GetObject(((string)(StringDecoder.Get(42687))))));
-			this.dialogList.Name = ((string)(StringDecoder.Get(42726)));
+			this.dialogList.ImeMode = ((System.Windows.Forms.ImeMode)(resources.GetObject(((string)(StringProtection.StringTable.Get(42650))))));
+			this.dialogList.Location = ((System.Drawing.Point)(resources.GetObject(((string)(StringProtection.StringTable.Get(42687))))));
+			this.dialogList.Name = ((string)(StringProtection.StringTable.Get(42726)));
 			this.dialogList.ParentPageDialog = null;
-			this.dialogList.RightToLeft = ((System.Windows.Forms.RightToLeft)(resources.GetObject(((string)(StringDecoder.Get(42747))))));
+			this.dialogList.RightToLeft = ((System.Windows.Forms.RightToLeft)(resources.GetObject(((string)(StringProtection.StringTable.Get(42747))))));
 			this.dialogList.SelectedPageNode = null;
-			this.dialogList.Size = ((System.Drawing.Size)(resources.GetObject(((string)(StringDecoder.Get(42792))))));
+			this.dialogList.Size = ((System.Drawing.Size)(resources.GetObject(((string)(StringProtection.StringTable.Get(42792))))));
 			this.dialogList.SplitterColor = System.Drawing.SystemColors.AppWorkspace;
 			this.dialogList.SplitterLeft = 92;
 			this.dialogList.SplitterVisible = true;
-			this.dialogList.TabIndex = ((int)(resources.GetObject(((string)(StringDecoder.Get(42823))))));
-			this.dialogList.Visible = ((bool)(resources.GetObject(((string)(StringDecoder.Get(42862))))));
+			this.dialogList.TabIndex = ((int)(resources.GetObject(((string)(StringProtection.StringTable.Get(42823))))));
+			this.dialogList.Visible = ((bool)(resources.GetObject(((string)(StringProtection.StringTable.Get(42862))))));
 			// 
 			// CyListDialog
 			// 
-			this.AccessibleDescription = resources.GetString(((string)(StringDecoder.Get(1547))));
-			this.AccessibleName = resources.GetString(((string)(StringDecoder.Get(1602))));
-			this.AutoScaleBaseSize = ((System.Drawing.Size)(resources.GetObject(((string)(StringDecoder.Get(1643))))));
-			this.AutoScroll = ((bool)(resources.GetObject(((string)(StringDecoder.Get(1690))))));
-			this.AutoScrollMargin = ((System.Drawing.Size)(resources.GetObject(((string)(StringDecoder.Get(1723))))));
-			this.AutoScrollMinSize = ((System.Drawing.Size)(resources.GetObject(((string)(StringDecoder.Get(1768))))));
-			this.BackgroundImage = ((System.Drawing.Image)(resources.GetObject(((string)(StringDecoder.Get(1815))))));
-			this.ClientSize = ((System.Drawing.Size)(resources.GetObject(((string)(StringDecoder.Get(1858))))));
+			this.AccessibleDescription = resources.GetString(((string)(StringProtection.StringTable.Get(1547))));
+			this.AccessibleName = resources.GetString(((string)(StringProtection.StringTable.Get(1602))));
+			this.AutoScaleBaseSize = ((System.Drawing.Size)(resources.GetObject(((string)(StringProtection.StringTable.Get(1643))))));
+			this.AutoScroll = ((bool)(resources.GetObject(((string)(StringProtection.StringTable.Get(1690))))));
+			this.AutoScrollMargin = ((System.Drawing.Size)(resources.GetObject(((string)(StringProtection.StringTable.Get(1723))))));
+			this.AutoScrollMinSize = ((System.Drawing.Size)(resources.GetObject(((string)(StringProtection.StringTable.Get(1768))))));
+			this.BackgroundImage = ((System.Drawing.Image)(resources.GetObject(((string)(StringProtection.StringTable.Get(1815))))));
+			this.ClientSize = ((System.Drawing.Size)(resources.GetObject(((string)(StringProtection.StringTable.Get(1858))))));
 			this.Controls.Add(this.dialogList);
-			this.Enabled = ((bool)(resources.GetObject(((string)(StringDecoder.Get(1891))))));
-			this.Font = ((System.Drawing.Font)(resources.GetObject(((string)(StringDecoder.Get(1918))))));
-			this.Icon = ((System.Drawing.Icon)(resources.GetObject(((string)(StringDecoder.Get(1939))))));
-			this.ImeMode = ((System.Windows.Forms.ImeMode)(resources.GetObject(((string)(StringDecoder.Get(1960))))));
-			this.Location = ((System.Drawing.Point)(resources.GetObject(((string)(StringDecoder.Get(1987))))));
-			this.MaximumSize = ((System.Drawing.Size)(resources.GetObject(((string)(StringDecoder.Get(2016))))));
-			this.MinimumSize = ((System.Drawing.Size)(resources.GetObject(((string)(StringDecoder.Get(2051))))));
-			this.Name = ((string)(StringDecoder.Get(42899)));
-			this.RightToLeft = ((System.Windows.Forms.RightToLeft)(resources.GetObject(((string)(StringDecoder.Get(2119))))));
-			this.StartPosition = ((System.Windows.Forms.FormStartPosition)(resources.GetObject(((string)(StringDecoder.Get(2154))))));
-			this.Text = resources.GetString(((string)(StringDecoder.Get(2193))));
+			this.Enabled = ((bool)(resources.GetObject(((string)(StringProtection.StringTable.Get(1891))))));
+			this.Font = ((System.Drawing.Font)(resources.GetObject(((string)(StringProtection.StringTable.Get(1918))))));
+			this.Icon = ((System.Drawing.Icon)(resources.GetObject(((string)(StringProtection.StringTable.Get(1939))))));
+			this.ImeMode = ((System.Windows.Forms.ImeMode)(resources.GetObject(((string)(StringProtection.StringTable.Get(1960))))));
+			this.Location = ((System.Drawing.Point)(resources.GetObject(((string)(StringProtection.StringTable.Get(1987))))));
+			this.MaximumSize = ((System.Drawing.Size)(resources.GetObject(((string)(StringProtection.StringTable.Get(2016))))));
+			this.MinimumSize = ((System.Drawing.Size)(resources.GetObject(((string)(StringProtection.StringTable.Get(2051))))));
+			this.Name = ((string)(StringProtection.StringTable.Get(42899)));
+			this.RightToLeft = ((System.Windows.Forms.RightToLeft)(resources.GetObject(((string)(StringProtection.StringTable.Get(2119))))));
+			this.StartPosition = ((System.Windows.Forms.FormStartPosition)(resources.GetObject(((string)(StringProtection.StringTable.Get(2154))))));
+			this.Text = resources.GetString(((string)(StringProtection.StringTable.Get(2193))));
 			this.Controls.SetChildIndex(this.dialogList, 0);
 			((System.ComponentModel.ISupportInitialize)(this.dialogList)).EndInit();
 			this.ResumeLayout(false);
@@ -119,13 +119,13 @@ namespace Brivelin.CyGUI.Base
 		internal override void SetupDialog()
 		{
 			// The list must be built before sizing, since item sizes depend on its pages.
-			dialogList.SetupList();
+			dialogList.ShowFirstPage();
 			AdjustDialogSize();
 		}
 	
 		internal override void AdjustDialogSize()
 		{
-			dialogList.AdjustItemSizes();
+			dialogList.CalculateDialogExtent();
 	
 			// Height minus client height is the frame and caption size, so the list fills the
 			// client area exactly.

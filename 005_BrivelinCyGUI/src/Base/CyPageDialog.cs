@@ -216,18 +216,18 @@ namespace Brivelin.CyGUI.Base
 				al.Add( clone );
 				clone.DialogDataObjects = al;
 			}
-			initEventArgs = new CyInitDialogEventArgs( clone );
-			InitializeDialog( initEventArgs );
+			initDialogEventArgs = new CyInitDialogEventArgs( clone );
+			OnInitDialog( initDialogEventArgs );
 
 			// PreInitialize must run on every page, including nested ones, before the dialog is
 			// shown and before request handlers let pages insert or remove nodes.
 			foreach (CyPageNode node in PageContainer.PageNodes)
-				ConnectDataRequestHandler( node, initEventArgs );
+				ConnectDataRequestHandler( node, initDialogEventArgs );
 
-			AddDataRequestHandlers( initEventArgs );
+			AddDataRequestHandlers( initDialogEventArgs );
 
 			// Starts as Cancel; it is passed to the pages when the dialog finishes.
-			finishEventArgs = new CyFinishDialogEventArgs( clone, DialogResult.Cancel );
+			finishDialogEventArgs = new CyFinishDialogEventArgs( clone, DialogResult.Cancel );
 
 			if (preselectPageNode >= 0 && preselectPageNode < PageContainer.PageNodes.Count)
 				PageContainer.SelectedPageNode = PageContainer.PageNodes[preselectPageNode];
@@ -245,7 +245,7 @@ namespace Brivelin.CyGUI.Base
 				// The clone is copied back before PersistData, so what gets persisted is the
 				// edited values.
 				dataObject.CopyValuesFrom( clone );
-				dataObject.PersistData();
+				dataObject.OnFireUpdateDialog();
 			}		
 	
 			// The finish event runs before the pages are disconnected, so pages still hold their
@@ -253,9 +253,9 @@ namespace Brivelin.CyGUI.Base
 			FinishDialog();
 
 			foreach (CyPageNode node in PageContainer.PageNodes)
-				DisconnectDataRequestHandler( node, finishEventArgs );
+				DisconnectDataRequestHandler( node, finishDialogEventArgs );
 
-			RemoveDataRequestHandlers( finishEventArgs );
+			RemoveDataRequestHandlers( finishDialogEventArgs );
 			
 			return rslt;
 		}
@@ -309,15 +309,15 @@ namespace Brivelin.CyGUI.Base
 			foreach (object clone in cloneList)
 				((CyDialogData)clone).DialogDataObjects = cloneList;
 
-			initEventArgs = new CyInitDialogEventArgs( cloneList );
-			InitializeDialog( initEventArgs );
+			initDialogEventArgs = new CyInitDialogEventArgs( cloneList );
+			OnInitDialog( initDialogEventArgs );
 
 			foreach (CyPageNode node in PageContainer.PageNodes)
-				ConnectDataRequestHandler( node, initEventArgs );
+				ConnectDataRequestHandler( node, initDialogEventArgs );
 
-			AddDataRequestHandlers( initEventArgs );
+			AddDataRequestHandlers( initDialogEventArgs );
 
-			finishEventArgs = new CyFinishDialogEventArgs( cloneList, DialogResult.Cancel );
+			finishDialogEventArgs = new CyFinishDialogEventArgs( cloneList, DialogResult.Cancel );
 
 			PageContainer.SelectedPageNode = PageContainer.PageNodes[0];
 			DialogResult rslt = base.ShowDialog( owner );
@@ -335,7 +335,7 @@ namespace Brivelin.CyGUI.Base
 					if (dataObject != null)
 					{
 						dataObject.CopyValuesFrom( cloneList[idx] as CyDialogData );
-						dataObject.PersistData();
+						dataObject.OnFireUpdateDialog();
 					}
 				}
 			}		
@@ -343,9 +343,9 @@ namespace Brivelin.CyGUI.Base
 			FinishDialog();
 
 			foreach (CyPageNode node in PageContainer.PageNodes)
-				DisconnectDataRequestHandler( node, finishEventArgs );
+				DisconnectDataRequestHandler( node, finishDialogEventArgs );
 
-			RemoveDataRequestHandlers( finishEventArgs );
+			RemoveDataRequestHandlers( finishDialogEventArgs );
 			
 			return rslt;
 		}
@@ -395,15 +395,15 @@ namespace Brivelin.CyGUI.Base
 			foreach (CyDialogData data in dataList)
 				data.DialogDataObjects = dataList;
 
-			initEventArgs = new CyInitDialogEventArgs( dataList );
-			InitializeDialog( initEventArgs );
+			initDialogEventArgs = new CyInitDialogEventArgs( dataList );
+			OnInitDialog( initDialogEventArgs );
 
 			foreach (CyPageNode node in PageContainer.PageNodes)
-				ConnectDataRequestHandler( node, initEventArgs );
+				ConnectDataRequestHandler( node, initDialogEventArgs );
 
-			AddDataRequestHandlers( initEventArgs );
+			AddDataRequestHandlers( initDialogEventArgs );
 
-			finishEventArgs = new CyFinishDialogEventArgs( dataList, DialogResult.Cancel );
+			finishDialogEventArgs = new CyFinishDialogEventArgs( dataList, DialogResult.Cancel );
 
 			if (preselectPageNode >= 0 && preselectPageNode < PageContainer.PageNodes.Count)
 				PageContainer.SelectedPageNode = PageContainer.PageNodes[preselectPageNode];
@@ -412,7 +412,7 @@ namespace Brivelin.CyGUI.Base
 			
 			DialogResult rslt = base.ShowDialog( owner );
 
-			finishEventArgs.Result = rslt;
+			finishDialogEventArgs.Result = rslt;
 
 			foreach (CyDialogData data in dataList)
 				data.DialogDataObjects = null;
@@ -427,7 +427,7 @@ namespace Brivelin.CyGUI.Base
 				if ( dialogObject.ApplyDataToObject( dataList, null ) )
 				{
 					foreach (CyDialogData data in dataList)
-						data.PersistData( dialogObject );
+						data.OnFireUpdateDialog( (object)dialogObject );
 				}
 				
 				dialogObject.FinalizeUpdate( updateState );
@@ -436,9 +436,9 @@ namespace Brivelin.CyGUI.Base
 			FinishDialog();
 
 			foreach (CyPageNode node in PageContainer.PageNodes)
-				DisconnectDataRequestHandler( node, finishEventArgs );
+				DisconnectDataRequestHandler( node, finishDialogEventArgs );
 
-			RemoveDataRequestHandlers( finishEventArgs );
+			RemoveDataRequestHandlers( finishDialogEventArgs );
 
 			return rslt;
 		}
@@ -540,15 +540,15 @@ namespace Brivelin.CyGUI.Base
 						data.DialogDataObjects = list;
 			}
 
-			initEventArgs = new CyInitDialogEventArgs( datas, dataLists );
-			InitializeDialog( initEventArgs );
+			initDialogEventArgs = new CyInitDialogEventArgs( datas, dataLists );
+			OnInitDialog( initDialogEventArgs );
 
 			foreach (CyPageNode node in PageContainer.PageNodes)
-				ConnectDataRequestHandler( node, initEventArgs );
+				ConnectDataRequestHandler( node, initDialogEventArgs );
 
-			AddDataRequestHandlers( initEventArgs );
+			AddDataRequestHandlers( initDialogEventArgs );
 
-			finishEventArgs = new CyFinishDialogEventArgs( datas, dataLists, DialogResult.Cancel );
+			finishDialogEventArgs = new CyFinishDialogEventArgs( datas, dataLists, DialogResult.Cancel );
 
 			PageContainer.SelectedPageNode = PageContainer.PageNodes[0];
 			DialogResult rslt = base.ShowDialog( owner );
@@ -581,7 +581,7 @@ namespace Brivelin.CyGUI.Base
 					if ( dialogObject.ApplyDataToObject( datas, null ) )
 					{
 						foreach (CyDialogData data in datas)
-							data.PersistData( dialogObject );
+							data.OnFireUpdateDialog( (object)dialogObject );
 					}
 
 					dialogObject.FinalizeUpdate( updateState );
@@ -600,7 +600,7 @@ namespace Brivelin.CyGUI.Base
 							if (list != null)
 							{
 								foreach (CyDialogData data in list)
-									data.PersistData( tmpObj );
+									data.OnFireUpdateDialog( (object)tmpObj );
 							}
 						}
 
@@ -612,9 +612,9 @@ namespace Brivelin.CyGUI.Base
 			FinishDialog();
 
 			foreach (CyPageNode node in PageContainer.PageNodes)
-				DisconnectDataRequestHandler( node, finishEventArgs );
+				DisconnectDataRequestHandler( node, finishDialogEventArgs );
 
-			RemoveDataRequestHandlers( finishEventArgs );
+			RemoveDataRequestHandlers( finishDialogEventArgs );
 
 			return rslt;
 		}
@@ -643,7 +643,7 @@ namespace Brivelin.CyGUI.Base
 				
 				if (dataProvider != null)
 				{
-					if ( dataProvider != previewWindow.DataProvider )
+					if ( dataProvider != previewWindow.DesignTimePreview )
 						AddPreviewProvider( dataProvider );
 				}
 			}
@@ -661,7 +661,7 @@ namespace Brivelin.CyGUI.Base
 		static private void InitializePageDialogs(CyPageNode pageNode, object associatedDataObject)
 		{
 			if ( associatedDataObject == pageNode.DataObject.Parent )
-				pageNode.DialogPage.OnInitializePage(false);
+				pageNode.DialogPage.ApplyDataToParent(false);
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				InitializePageDialogs(childNode, associatedDataObject);
@@ -678,12 +678,12 @@ namespace Brivelin.CyGUI.Base
 			{
 				if (!processedDataObjects.Contains(pageNode.DataObject))
 				{
-					pageNode.DialogPage.OnInitializePage(false);
+					pageNode.DialogPage.ApplyDataToParent(false);
 					processedDataObjects.Add(pageNode.DataObject);
 				}
 			}
 			else
-				pageNode.DialogPage.OnInitializePage(false);
+				pageNode.DialogPage.ApplyDataToParent(false);
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				InitializePageDialogs(childNode, processedDataObjects);
@@ -699,13 +699,13 @@ namespace Brivelin.CyGUI.Base
 		{
 			try
 			{
-				PageContainer.SelectedPageNode.DialogPage.OnInitializePage();
+				PageContainer.SelectedPageNode.DialogPage.Process();
 
 				PageEventHandlingType pageEventHandling = dataEventHandling;
 				switch (pageEventHandling)
 				{
 					case PageEventHandlingType.FirstPageDataObject:
-						PageContainer.PageNodes[0].DialogPage.OnInitializePage(true);
+						PageContainer.PageNodes[0].DialogPage.ApplyDataToParent(true);
 						break;
 					case PageEventHandlingType.FirstPageDataParent:
 					{
@@ -718,7 +718,7 @@ namespace Brivelin.CyGUI.Base
 						break;
 					}
 					case PageEventHandlingType.SelectedPageDataObject:
-						PageContainer.SelectedPageNode.DialogPage.OnInitializePage(true);
+						PageContainer.SelectedPageNode.DialogPage.ApplyDataToParent(true);
 						break;
 					case PageEventHandlingType.SelectedPageDataParent:
 					{
@@ -762,7 +762,7 @@ namespace Brivelin.CyGUI.Base
 		static private void InitializePageDialogsDefaults(CyPageNode pageNode, object associatedDataObject, CyDialogDefaultsEventArgs e)
 		{
 			if ( associatedDataObject == pageNode.DataObject.Parent )
-				pageNode.DialogPage.OnInitializePageDefaults(e);
+				pageNode.DialogPage.GetDefaultsFromParent(e);
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				InitializePageDialogsDefaults(childNode, associatedDataObject, e);
@@ -774,12 +774,12 @@ namespace Brivelin.CyGUI.Base
 			{
 				if (!processedDataObjects.Contains(pageNode.DataObject))
 				{
-					pageNode.DialogPage.OnInitializePageDefaults(e);
+					pageNode.DialogPage.GetDefaultsFromParent(e);
 					processedDataObjects.Add(pageNode.DataObject);
 				}
 			}
 			else
-				pageNode.DialogPage.OnInitializePageDefaults(e);
+				pageNode.DialogPage.GetDefaultsFromParent(e);
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				InitializePageDialogsDefaults(childNode, processedDataObjects, e);
@@ -803,14 +803,14 @@ namespace Brivelin.CyGUI.Base
 				switch (pageEventHandling)
 				{
 					case PageEventHandlingType.FirstPageDataObject:
-						PageContainer.PageNodes[0].DialogPage.OnInitializePageDefaults( dialogDefaultsArgs );
+						PageContainer.PageNodes[0].DialogPage.GetDefaultsFromParent( dialogDefaultsArgs );
 						break;
 					case PageEventHandlingType.FirstPageDataParent:
 						foreach (CyPageNode node in PageContainer.PageNodes)
 							InitializePageDialogsDefaults(node, PageContainer.PageNodes[0].DialogPage.Data.Parent, dialogDefaultsArgs);
 						break;
 					case PageEventHandlingType.SelectedPageDataObject:
-						PageContainer.SelectedPageNode.DialogPage.OnInitializePageDefaults( dialogDefaultsArgs );
+						PageContainer.SelectedPageNode.DialogPage.GetDefaultsFromParent( dialogDefaultsArgs );
 						break;
 					case PageEventHandlingType.SelectedPageDataParent:
 						foreach (CyPageNode node in PageContainer.PageNodes)
@@ -844,7 +844,7 @@ namespace Brivelin.CyGUI.Base
 		private void InitializeOptionsDialog(CyPageNode pageNode, object associatedDataObject)
 		{
 			if ( associatedDataObject == pageNode.DataObject.Parent )
-				pageNode.DialogPage.OnInitializePageOptions(optionsWindow.PropertyGrid);
+				pageNode.DialogPage.InitializePropertyGridOptions(optionsWindow.PropertyGrid);
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				InitializeOptionsDialog(childNode, associatedDataObject);
@@ -856,12 +856,12 @@ namespace Brivelin.CyGUI.Base
 			{
 				if (!processedDataObjects.Contains(pageNode.DataObject))
 				{
-					pageNode.DialogPage.OnInitializePageOptions(optionsWindow.PropertyGrid);
+					pageNode.DialogPage.InitializePropertyGridOptions(optionsWindow.PropertyGrid);
 					processedDataObjects.Add(pageNode.DataObject);
 				}
 			}
 			else
-				pageNode.DialogPage.OnInitializePageOptions(optionsWindow.PropertyGrid);
+				pageNode.DialogPage.InitializePropertyGridOptions(optionsWindow.PropertyGrid);
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				InitializeOptionsDialog(childNode, processedDataObjects);
@@ -889,14 +889,14 @@ namespace Brivelin.CyGUI.Base
 				switch (pageEventHandling)
 				{
 					case PageEventHandlingType.FirstPageDataObject:
-						PageContainer.PageNodes[0].DialogPage.OnInitializePageOptions(optionsWindow.PropertyGrid);
+						PageContainer.PageNodes[0].DialogPage.InitializePropertyGridOptions(optionsWindow.PropertyGrid);
 						break;
 					case PageEventHandlingType.FirstPageDataParent:
 						foreach (CyPageNode node in PageContainer.PageNodes)
 							InitializeOptionsDialog(node, PageContainer.PageNodes[0].DialogPage.Data.Parent);
 						break;
 					case PageEventHandlingType.SelectedPageDataObject:
-						PageContainer.SelectedPageNode.DialogPage.OnInitializePageOptions(optionsWindow.PropertyGrid);
+						PageContainer.SelectedPageNode.DialogPage.InitializePropertyGridOptions(optionsWindow.PropertyGrid);
 						break;
 					case PageEventHandlingType.SelectedPageDataParent:
 						foreach (CyPageNode node in PageContainer.PageNodes)
@@ -937,7 +937,7 @@ namespace Brivelin.CyGUI.Base
 		static private void InitializePreviewDialog(CyPageNode pageNode, object associatedDataObject, BrivelinPreview preview)
 		{
 			if ( associatedDataObject == pageNode.DataObject.Parent )
-				pageNode.DialogPage.OnInitializePagePreview(preview);
+				pageNode.DialogPage.InitializePreview(preview);
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				InitializePreviewDialog(childNode, associatedDataObject, preview);
@@ -949,12 +949,12 @@ namespace Brivelin.CyGUI.Base
 			{
 				if (!processedDataObjects.Contains(pageNode.DataObject))
 				{
-					pageNode.DialogPage.OnInitializePagePreview(preview);
+					pageNode.DialogPage.InitializePreview(preview);
 					processedDataObjects.Add(pageNode.DataObject);
 				}
 			}
 			else
-				pageNode.DialogPage.OnInitializePagePreview(preview);
+				pageNode.DialogPage.InitializePreview(preview);
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				InitializePreviewDialog(childNode, processedDataObjects, preview);
@@ -967,7 +967,7 @@ namespace Brivelin.CyGUI.Base
 		static private void SetPreview3DAll(CyPageNode pageNode, object associatedDataObject)
 		{
 			if ( associatedDataObject == pageNode.DataObject.Parent )
-                pageNode.DialogPage.OnSetPreview();
+                pageNode.DialogPage.InitializePreviewObject();
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				SetPreview3DAll(childNode, associatedDataObject);
@@ -979,12 +979,12 @@ namespace Brivelin.CyGUI.Base
 			{
 				if (!processedDataObjects.Contains(pageNode.DataObject))
 				{
-                    pageNode.DialogPage.OnSetPreview();
+                    pageNode.DialogPage.InitializePreviewObject();
 					processedDataObjects.Add(pageNode.DataObject);
 				}
 			}
 			else
-                pageNode.DialogPage.OnSetPreview();
+                pageNode.DialogPage.InitializePreviewObject();
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				SetPreview3DAll(childNode, processedDataObjects);
@@ -1060,8 +1060,8 @@ namespace Brivelin.CyGUI.Base
 			switch (pageEventHandling)
 			{
 				case PageEventHandlingType.FirstPageDataObject:
-					PageContainer.PageNodes[0].DialogPage.OnInitializePagePreview(previewWindow.PreviewControl);
-					PageContainer.PageNodes[0].DialogPage.OnSetPreview();
+					PageContainer.PageNodes[0].DialogPage.InitializePreview(previewWindow.PreviewControl);
+					PageContainer.PageNodes[0].DialogPage.InitializePreviewObject();
 					break;
 				case PageEventHandlingType.FirstPageDataParent:
 					foreach (CyPageNode node in PageContainer.PageNodes)
@@ -1071,8 +1071,8 @@ namespace Brivelin.CyGUI.Base
                     }
 					break;
 				case PageEventHandlingType.SelectedPageDataObject:
-					PageContainer.SelectedPageNode.DialogPage.OnInitializePagePreview(previewWindow.PreviewControl);
-					PageContainer.SelectedPageNode.DialogPage.OnSetPreview();
+					PageContainer.SelectedPageNode.DialogPage.InitializePreview(previewWindow.PreviewControl);
+					PageContainer.SelectedPageNode.DialogPage.InitializePreviewObject();
 					break;
 				case PageEventHandlingType.SelectedPageDataParent:
 					foreach (CyPageNode node in PageContainer.PageNodes)
@@ -1165,7 +1165,7 @@ namespace Brivelin.CyGUI.Base
 		static private void InitializePresetPageDialogs(CyPageNode pageNode, object associatedDataObject)
 		{
 			if ( associatedDataObject == pageNode.DataObject.Parent )
-				pageNode.DialogPage.OnInitializePagePreset();
+				pageNode.DialogPage.InitializePreset();
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				InitializePresetPageDialogs(childNode, associatedDataObject);
@@ -1177,12 +1177,12 @@ namespace Brivelin.CyGUI.Base
 			{
 				if (!processedDataObjects.Contains(pageNode.DataObject))
 				{
-					pageNode.DialogPage.OnInitializePagePreset();
+					pageNode.DialogPage.InitializePreset();
 					processedDataObjects.Add(pageNode.DataObject);
 				}
 			}
 			else
-				pageNode.DialogPage.OnInitializePagePreset();
+				pageNode.DialogPage.InitializePreset();
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				InitializePresetPageDialogs(childNode, processedDataObjects);
@@ -1191,7 +1191,7 @@ namespace Brivelin.CyGUI.Base
 		static private void OpenPresetPageDialogs(CyPageNode pageNode, object associatedDataObject)
 		{
 			if ( associatedDataObject == pageNode.DataObject.Parent )
-				pageNode.DialogPage.OnOpenPagePreset();
+				pageNode.DialogPage.ReloadDefaultPreset();
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				OpenPresetPageDialogs(childNode, associatedDataObject);
@@ -1203,12 +1203,12 @@ namespace Brivelin.CyGUI.Base
 			{
 				if (!processedDataObjects.Contains(pageNode.DataObject))
 				{
-					pageNode.DialogPage.OnOpenPagePreset();
+					pageNode.DialogPage.ReloadDefaultPreset();
 					processedDataObjects.Add(pageNode.DataObject);
 				}
 			}
 			else
-				pageNode.DialogPage.OnOpenPagePreset();
+				pageNode.DialogPage.ReloadDefaultPreset();
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				OpenPresetPageDialogs(childNode, processedDataObjects);
@@ -1217,7 +1217,7 @@ namespace Brivelin.CyGUI.Base
 		static private void SavePresetPageDialogs(CyPageNode pageNode, object associatedDataObject)
 		{
 			if ( associatedDataObject == pageNode.DataObject.Parent )
-				pageNode.DialogPage.OnSavePagePreset();
+				pageNode.DialogPage.SaveDefaultPreset();
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				SavePresetPageDialogs(childNode, associatedDataObject);
@@ -1229,12 +1229,12 @@ namespace Brivelin.CyGUI.Base
 			{
 				if (!processedDataObjects.Contains(pageNode.DataObject))
 				{
-					pageNode.DialogPage.OnSavePagePreset();
+					pageNode.DialogPage.SaveDefaultPreset();
 					processedDataObjects.Add(pageNode.DataObject);
 				}
 			}
 			else
-				pageNode.DialogPage.OnSavePagePreset();
+				pageNode.DialogPage.SaveDefaultPreset();
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				SavePresetPageDialogs(childNode, processedDataObjects);
@@ -1246,14 +1246,14 @@ namespace Brivelin.CyGUI.Base
 			switch (pageEventHandling)
 			{
 				case PageEventHandlingType.FirstPageDataObject:
-					PageContainer.PageNodes[0].DialogPage.OnInitializePagePreset();
+					PageContainer.PageNodes[0].DialogPage.InitializePreset();
 					break;
 				case PageEventHandlingType.FirstPageDataParent:
 					foreach (CyPageNode node in PageContainer.PageNodes)
 						InitializePresetPageDialogs(node, PageContainer.PageNodes[0].DialogPage.Data.Parent);
 					break;
 				case PageEventHandlingType.SelectedPageDataObject:
-					PageContainer.SelectedPageNode.DialogPage.OnInitializePagePreset();
+					PageContainer.SelectedPageNode.DialogPage.InitializePreset();
 					break;
 				case PageEventHandlingType.SelectedPageDataParent:
 					foreach (CyPageNode node in PageContainer.PageNodes)
@@ -1279,14 +1279,14 @@ namespace Brivelin.CyGUI.Base
 			switch (pageEventHandling)
 			{
 				case PageEventHandlingType.FirstPageDataObject:
-					PageContainer.PageNodes[0].DialogPage.OnOpenPagePreset();
+					PageContainer.PageNodes[0].DialogPage.ReloadDefaultPreset();
 					break;
 				case PageEventHandlingType.FirstPageDataParent:
 					foreach (CyPageNode node in PageContainer.PageNodes)
 						OpenPresetPageDialogs(node, PageContainer.PageNodes[0].DialogPage.Data.Parent);
 					break;
 				case PageEventHandlingType.SelectedPageDataObject:
-					PageContainer.SelectedPageNode.DialogPage.OnOpenPagePreset();
+					PageContainer.SelectedPageNode.DialogPage.ReloadDefaultPreset();
 					break;
 				case PageEventHandlingType.SelectedPageDataParent:
 					foreach (CyPageNode node in PageContainer.PageNodes)
@@ -1312,14 +1312,14 @@ namespace Brivelin.CyGUI.Base
 			switch (pageEventHandling)
 			{
 				case PageEventHandlingType.FirstPageDataObject:
-					PageContainer.PageNodes[0].DialogPage.OnSavePagePreset();
+					PageContainer.PageNodes[0].DialogPage.SaveDefaultPreset();
 					break;
 				case PageEventHandlingType.FirstPageDataParent:
 					foreach (CyPageNode node in PageContainer.PageNodes)
 						SavePresetPageDialogs(node, PageContainer.PageNodes[0].DialogPage.Data.Parent);
 					break;
 				case PageEventHandlingType.SelectedPageDataObject:
-					PageContainer.SelectedPageNode.DialogPage.OnSavePagePreset();
+					PageContainer.SelectedPageNode.DialogPage.SaveDefaultPreset();
 					break;
 				case PageEventHandlingType.SelectedPageDataParent:
 					foreach (CyPageNode node in PageContainer.PageNodes)
@@ -1348,7 +1348,7 @@ namespace Brivelin.CyGUI.Base
 		/// </summary>
 		static private void SetFinishingAll(CyPageNode pageNode, CyFinishDialogEventArgs e)
 		{
-			pageNode.DialogPage.OnFinishedPage(e);
+			pageNode.DialogPage.OnFinishingDialog(e);
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				SetFinishingAll(childNode, e);
@@ -1357,12 +1357,12 @@ namespace Brivelin.CyGUI.Base
 		#endregion
 
 		/// <summary>
-		/// Uses the stored finishEventArgs, not e, so the pages get the args built by ShowDialog.
+		/// Uses the stored finishDialogEventArgs, not e, so the pages get the args built by ShowDialog.
 		/// </summary>
 		private void OnFinishDialog(object sender, CyFinishDialogEventArgs e)
 		{
 			foreach (CyPageNode node in PageContainer.PageNodes)
-				SetFinishingAll(node, finishEventArgs);
+				SetFinishingAll(node, finishDialogEventArgs);
 		}
 		#endregion
 
@@ -1378,7 +1378,7 @@ namespace Brivelin.CyGUI.Base
 		{
 			ISupportPreInitialize preInitialize = pageNode.DialogPage as ISupportPreInitialize;
 			if (preInitialize == null || !preInitialize.PreInitialized)
-				pageNode.DialogPage.PreInitialize( e );
+				pageNode.DialogPage.OnInitDialog( e );
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				ConnectDataRequestHandler(childNode, e);
@@ -1386,7 +1386,7 @@ namespace Brivelin.CyGUI.Base
 	
 		static private void DisconnectDataRequestHandler(CyPageNode pageNode, CyFinishDialogEventArgs e)
 		{
-			pageNode.DialogPage.PostFinish( e );
+			pageNode.DialogPage.OnFinishedDialog( e );
 
 			foreach (CyPageNode childNode in pageNode.PageNodes)
 				DisconnectDataRequestHandler(childNode, e);
@@ -1612,7 +1612,7 @@ namespace Brivelin.CyGUI.Base
 			if ( node != null )
 			{
 				if ( node.DialogPage != null )
-					CyBaseDialog.ActivateInitiallyFocusedControl( node.DialogPage.PageControl );
+					CyBaseDialog.ActivateInitiallyFocusedControl( node.DialogPage.InitiallyFocusedControl );
 			}
 		}
 

@@ -74,7 +74,7 @@ namespace Brivelin.CyGUI.Base {
             pageNodes = new CyPageNodeCollection(this);
             // The page keeps a back reference to its node, so a page instance belongs to at most
             // one node at a time.
-            dialogPage.pageNode = this;
+            dialogPage.AssignedPageNode = this;
         }
 
         /// <summary>
@@ -372,7 +372,7 @@ namespace Brivelin.CyGUI.Base {
                     // Add to new parent, if not dynamically added and not initializing
                     if (isDynamicallyAdded == false) {
                         if (DialogPageContainer != null) {
-                            if (!DialogPageContainer.InitializeMode) {
+                            if (!DialogPageContainer.Initializing) {
                                 newParentNode.DialogPageContainer.AddNewPage(newParentNode, this);
                             }
                         }

@@ -150,7 +150,7 @@ namespace Brivelin.CyGUI.Base {
         /// <param name="sharedPageType"></param>
         /// <returns></returns>
         private CySharedDialogPage GetSharedPage(Type sharedPageType) {
-            return Parent.DialogPageContainer.FindSharedPage(sharedPageType);
+            return Parent.DialogPageContainer.GetSharedDialogPage(sharedPageType);
         }
 
         /// <summary>
@@ -159,7 +159,7 @@ namespace Brivelin.CyGUI.Base {
         /// </summary>
         /// <param name="lastOwnerType"></param>
         private void CheckForDisposingSP(Type lastOwnerType) {
-            Parent.DialogPageContainer.CheckForDisposingSP(lastOwnerType);
+            Parent.DialogPageContainer.ReleaseSharedDialogPage(lastOwnerType);
         }
         #endregion
 

@@ -23,7 +23,7 @@ namespace Brivelin.CyGUI.Base
 		public virtual void OnPageInstanceChanged(CyPageNode pageNode)
 		{
 			// Overrides must call base, or dialogPageNode keeps pointing at the previous node.
-			dialogPageNode = pageNode;
+			AssignedPageNode = pageNode;
 		}
 	}
 }

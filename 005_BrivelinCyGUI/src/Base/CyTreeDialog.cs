@@ -120,24 +120,24 @@ namespace Brivelin.CyGUI.Base
 
 		internal override void AdjustDialogSize()
 		{
-			dialogTree.UpdatePageNodeTextSize();
+			dialogTree.AdjustLayout();
 			AdjustPageContainerSize();
 		}
 
 		internal override void AdjustPageContainerSize()
 		{
-			dialogTree.UpdateSelfHorzScroll();
+			dialogTree.ResizeLayout();
 			// Non-client height (title bar and borders) is kept so the client area equals the tree
 			// height. For example, Height 400 and ClientSize.Height 370 give 30.
 			int deltaHeight = this.Height - this.ClientSize.Height;
 			this.Height = dialogTree.Height + deltaHeight;
 
 			// Width is calculated from the size of the pageContainer and the size of the DialogPageControlBar (Size is static)
-			this.Width = dialogTree.Width + CyPageDialog.ControlBarWidth;
+			this.Width = dialogTree.Width + ControlBarWidth;
 
-			if (this.Height < CyPageDialog.minimumDialogHeight)
+			if (this.Height < minimumDialogHeight)
 			{
-				this.Height = CyPageDialog.minimumDialogHeight;
+				this.Height = minimumDialogHeight;
 				// After clamping to the minimum, the tree is stretched to fill the client area.
 				// For example, a minimum of 300 and a delta of 30 give a tree of 270.
 				dialogTree.Height = this.Height - deltaHeight;

@@ -99,7 +99,7 @@ namespace Brivelin.CyGUI.Base
 			OnInitDialog(initDlgEvtArgs);
 			foreach (CyWizardPage page in wizardPages)
 			{
-				page.InitializePage(initDlgEvtArgs);
+				page.OnInitWizardPage(initDlgEvtArgs);
 			}
 			
 			// Starts as Cancel; only btnNext_Click on the last page changes Result to OK. The
@@ -128,7 +128,7 @@ namespace Brivelin.CyGUI.Base
 					if (objToReplace != null)
 					{
 						objToReplace.CopyValuesFrom(copyOfObjects[i] as CyDialogData);
-						objToReplace.AfterInitialization();
+						objToReplace.OnFireUpdateDialog();
 					}
 				}
 			}
@@ -139,7 +139,7 @@ namespace Brivelin.CyGUI.Base
 			
 			foreach (CyWizardPage page in wizardPages)
 			{
-				page.FinishedPage(finDlgEvtArgs);
+				page.OnFinishedWizardPage(finDlgEvtArgs);
 			}
 			return result;
 		}
@@ -550,7 +550,7 @@ namespace Brivelin.CyGUI.Base
 						if (objToReplace != null)
 						{
 							objToReplace.CopyValuesFrom(this.finDlgEvtArgs.DataList[i] as CyDialogData);
-							objToReplace.AfterInitialization();
+							objToReplace.OnFireUpdateDialog();
 						}
 					}
 				}
@@ -559,7 +559,7 @@ namespace Brivelin.CyGUI.Base
 				
 				foreach (CyWizardPage page in this.wizardPages)
 				{
-					page.FinishedPage(this.finDlgEvtArgs);
+					page.OnFinishedWizardPage(this.finDlgEvtArgs);
 				}
 			}
 			else
@@ -586,10 +586,10 @@ namespace Brivelin.CyGUI.Base
 			if (e.Result != DialogResult.OK)
 				return;
 			int index = currPageIndex;
-			this.wizardPages[index].PreFinishPage();
+			this.wizardPages[index].ExplicitWizardPageMayChanged();
 			foreach (CyWizardPage page in wizardPages)
 			{
-				page.FinishingPage(this.finDlgEvtArgs);
+				page.OnFinishingWizardPage(this.finDlgEvtArgs);
 			}
 		}
 		#endregion CyWizard Event Implementations
@@ -705,7 +705,7 @@ namespace Brivelin.CyGUI.Base
 				if (itemToInitialize.PreInitialized)
 				{
 					itemToInitialize.PostInitialize();
-					newPage.InitializePage(this.initDlgEvtArgs);
+					newPage.OnInitWizardPage(this.initDlgEvtArgs);
 				}
 			}
 

@@ -171,7 +171,7 @@ namespace Brivelin.CyGUI.Base
             switch (UpdateDialogData(true))
             {
                 case UpdateDialogDataResult.DataValidated:
-                    this.m_data.NotifyDialogs(e);
+                    this.m_data.InvokeEvent(DialogDataEventType.UpdateDialog, null, e);
                     break;
                 case UpdateDialogDataResult.DataInvalid:
                     this.m_data.Validated = false;

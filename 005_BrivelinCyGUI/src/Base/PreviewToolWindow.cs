@@ -117,7 +117,7 @@ namespace Brivelin.CyGUI.Base
       this.previewControl.BackgroundTopColor = Color.FromArgb(0, 0, 0, 102);
       this.previewControl.BackpicURL = "";
       this.previewControl.CurrentObject = null;
-      this.previewControl.DisplayMode = Brivelin.MeltaBex.Public.DisplayMode.Ball;
+      this.previewControl.DisplayMode = Brivelin.MeltaBex.Public.DisplayMode.GouraudTextured;
       this.previewControl.Dock = ((System.Windows.Forms.DockStyle)(resources.GetObject("previewControl.Dock")));
       this.previewControl.DrawSnapGhost = true;
       this.previewControl.Enabled = ((System.Boolean)(resources.GetObject("previewControl.Enabled")));
@@ -137,7 +137,7 @@ namespace Brivelin.CyGUI.Base
       this.previewControl.Ortho = false;
       this.previewControl.PhiPsiLocked = false;
       this.previewControl.PickRadius = 7.5F;
-      this.previewControl.RayAntialias = Preview.AntialiasMode.simple;
+      this.previewControl.RayAntialias = Preview.AntialiasMode.Light;
       this.previewControl.RightToLeft = ((System.Windows.Forms.RightToLeft)(resources.GetObject("previewControl.RightToLeft")));
       this.previewControl.Size = ((System.Drawing.Size)(resources.GetObject("previewControl.Size")));
       this.previewControl.SnapEditing = false;
@@ -148,7 +148,7 @@ namespace Brivelin.CyGUI.Base
       this.previewControl.SnapPointsVisible = false;
       this.previewControl.SnapPointTransparency = 0.25f;
       this.previewControl.SnapRadius = 0.3;
-      this.previewControl.SnapsOn = SnapFlags.None | SnapFlags.Atom | SnapFlags.Point | SnapFlags.Line;
+      this.previewControl.SnapsOn = SnapFlags.SnapOnNothing | SnapFlags.SnapOnPoints | SnapFlags.SnapOnLines;
       this.previewControl.TabIndex = ((System.Int32)(resources.GetObject("previewControl.TabIndex")));
       this.previewControl.UIEnabled = true;
       this.previewControl.Visible = ((System.Boolean)(resources.GetObject("previewControl.Visible")));

@@ -120,7 +120,7 @@ namespace Brivelin.CyGUI.Base
 			{
 				// GetThemeColor writes a Win32 COLORREF; if it fails, color stays 0 and converts
 				// to black rather than Color.Empty.
-				UxThemeApi.GetThemeColor(hTheme, partID, stateID, propID, ref color);
+				UxThemeApi.GetThemeColor(hTheme, partID, stateID, propID, out color);
 				return ColorTranslator.FromWin32(color);
 			}
 			catch(Exception)

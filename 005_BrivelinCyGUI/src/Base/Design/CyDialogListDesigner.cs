@@ -7,6 +7,7 @@ using System.Drawing.Design;
 using System.Collections;
 using System.Windows.Forms;
 using System.Windows.Forms.Design;
+using Brivelin.PrilaZo.Win32;
 
 namespace Brivelin.CyGUI.Base.Design
 {
@@ -60,7 +61,7 @@ namespace Brivelin.CyGUI.Base.Design
 				ArrayList list = new ArrayList();
 				// Assumes Initialize has set owner; this getter throws if the control was not a
 				// CyDialogList.
-				foreach (CyPageNode node in this.GetDescendants(owner.RootPageNode))
+				foreach (CyPageNode node in this.GetDescendants(owner.rootPage))
 				{
 					list.Add(node.DialogPage);
 				}
@@ -187,7 +188,7 @@ namespace Brivelin.CyGUI.Base.Design
 					// Force selection
 					switch(m.Msg)
 					{
-						case (int)WindowsMessages.WM_LBUTTONDOWN:
+						case (int)User32Api.WM_LBUTTONDOWN:
 							// LParam holds client coordinates packed low word X, high word Y; the
 							// Point(int) constructor unpacks them.
 							pt = new Point((int)m.LParam.ToInt32());
@@ -197,7 +198,7 @@ namespace Brivelin.CyGUI.Base.Design
 							ForceSelection();
 							if (item != null)
 							{
-								owner.SetSelectedPageNode(item);
+								owner.SelectedPageNode = owner.GetPageNodeAt(pt);
 								mouseDown = true;
 								dragged = false;
 								task = owner.SelectedPageNode;
@@ -207,7 +208,7 @@ namespace Brivelin.CyGUI.Base.Design
 							// so the list bar handles the item click itself.
 							BaseWndProc(ref m);
 							break;
-						case (int)WindowsMessages.WM_MOUSEMOVE:
+						case (int)User32Api.WM_MOUSEMOVE:
 							if (mouseDown && task != null)
 							{	
 								// Any move away from the exact press point counts as a drag and
@@ -231,7 +232,7 @@ namespace Brivelin.CyGUI.Base.Design
 							}
 							base.WndProc(ref m);
 							break;
-						case (int)WindowsMessages.WM_LBUTTONUP:
+						case (int)User32Api.WM_LBUTTONUP:
 							// Release ends the drag state; no node move happens here.
 							mouseDown = false;
 							dragged = false;
@@ -239,10 +240,10 @@ namespace Brivelin.CyGUI.Base.Design
 							target = null;
 							base.WndProc(ref m);
 							break;
-						case (int)WindowsMessages.WM_RBUTTONDOWN:
+						case (int)User32Api.WM_RBUTTONDOWN:
 							BaseWndProc(ref m);
 							break;
-						case (int)WindowsMessages.WM_RBUTTONUP:
+						case (int)User32Api.WM_RBUTTONUP:
 							pt = new Point(m.LParam.ToInt32());
 							// The context menu needs screen coordinates, while LParam is in client
 							// coordinates.
@@ -250,7 +251,7 @@ namespace Brivelin.CyGUI.Base.Design
 							item = owner.ListBar.GetItemAt(pt.X, pt.Y);
 							// The right-clicked item is selected first, so the menu's verbs act on
 							// it.
-							owner.SetSelectedPageNode(item);
+							owner.SelectedPageNode = owner.GetPageNodeAt(pt);
 							ForceSelection();
 							menuService.ShowContextMenu(MenuCommands.SelectionMenu, menuPoint.X, menuPoint.Y);
 							BaseWndProc(ref m);
@@ -386,17 +387,17 @@ namespace Brivelin.CyGUI.Base.Design
 		protected void DropHilite(CyPageNode pageNode, bool hilite)
 		{
 			// Nodes without a UI object have nothing to color and are skipped.
-			if (pageNode.UiObject != null)
+			if (pageNode.CListNode != null)
 			{
 				if (hilite)
 				{
-					pageNode.UiObject.BackColor = SystemColors.Highlight;
-					pageNode.UiObject.ForeColor = SystemColors.HighlightText;
+					pageNode.CListNode.BackColor = SystemColors.Highlight;
+					pageNode.CListNode.ForeColor = SystemColors.HighlightText;
 				}
 				else
 				{
-					pageNode.UiObject.BackColor = owner.ListBar.BackColor;
-					pageNode.UiObject.ForeColor = owner.ListBar.ForeColor;
+					pageNode.CListNode.BackColor = owner.ListBar.BackColor;
+					pageNode.CListNode.ForeColor = owner.ListBar.ForeColor;
 				}
 			}
 		}

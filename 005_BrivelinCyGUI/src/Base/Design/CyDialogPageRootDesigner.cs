@@ -47,7 +47,7 @@ namespace Brivelin.CyGUI.Base.Design
 					  item.Bitmap = GetIcon(Type.GetType(className), item.DisplayName);
 					  item.Lock();		
 		
-					  ICollection toolboxitems = its.GetToolboxItems();
+					  System.Drawing.Design.ToolboxItemCollection toolboxitems = its.GetToolboxItems();
 					  // An existing entry is removed first so reloading does not leave duplicates
 					  // in Components.
 					  if (toolboxitems.Contains(item))

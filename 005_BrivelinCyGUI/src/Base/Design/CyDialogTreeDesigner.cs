@@ -126,7 +126,7 @@ namespace Brivelin.CyGUI.Base.Design
 
 				// The walk collects descendants only, so the root node's own page is never in this
 				// list. Every nested page is included, not just direct children.
-				foreach( CyPageNode page in GetSelectableChildPageNodes( _dialogTree.RootPageNode ) )
+				foreach( CyPageNode page in GetSelectableChildPageNodes( _dialogTree.rootPage ) )
 				{
 					list.Add( page.DialogPage );
 				}
@@ -342,7 +342,7 @@ namespace Brivelin.CyGUI.Base.Design
 			}
 			// Dropping a node onto one of its own descendants would make it its own ancestor, so
 			// the move is refused.
-			if( IsParent( dragPageNode.Node, dropTargetNode.Node ) )
+			if( IsParent( dragPageNode.CTreeNode, dropTargetNode.CTreeNode ) )
 			{		
 				// Cannot allow drag to child nodes. Show a message and stop the process.
 
@@ -377,7 +377,7 @@ namespace Brivelin.CyGUI.Base.Design
 			// Steps run in this order: detach from the old parent, set the index, then add. The
 			// node is never in two collections at once.
 			dragPageNode.Parent.PageNodes.Remove(dragPageNode);
-			dragPageNode.Index = index;
+			dragPageNode.CIndex = index;
 			CyPageNode		addedPage = pageNodes.Add( dragPageNode );
 			_dialogTree.SelectedPageNode = dragPageNode;
 
@@ -401,7 +401,7 @@ namespace Brivelin.CyGUI.Base.Design
 			ht.pt.x = p.X;
 			ht.pt.y = p.Y;
 
-			User32Api.SendMessage( _dialogTree.BaseControl.Handle, (uint)User32Api.TreeViewMessage.TVM_HITTEST, 0, ref ht );
+			User32Api.SendMessage( _dialogTree.Tree.Handle, User32Api.TVM_HITTEST, 0, ref ht );
 
 			// TVHT_ONITEMBUTTON (16) is the expand/collapse button area of an item.
 			return ( ht.flags & (uint)UITVHitTestFlags.TVHT_ONITEMBUTTON ) != 0;
@@ -430,26 +430,26 @@ namespace Brivelin.CyGUI.Base.Design
 		{
 			// Control.Handle would create the handle, so messages are only inspected once the
 			// inner tree exists.
-			if( _dialogTree.BaseControl.Created )
+			if( _dialogTree.Tree.Created )
 			{
 				// Messages for the inner tree and for the outer control are handled alike.
-				if( m.HWnd == _dialogTree.BaseControl.Handle || m.HWnd == _dialogTree.Handle )
+				if( m.HWnd == _dialogTree.Tree.Handle || m.HWnd == _dialogTree.Handle )
 				{
 					System.Drawing.Point		p;
 					UltraTreeNode				node;
 
 					switch( m.Msg )
 					{
-						case (int)User32Api.WinMessages.WM_LBUTTONDOWN:
+						case (int)User32Api.WM_LBUTTONDOWN:
 						{
 							// LParam packs client x in the low word and y in the high word.
 							p = new Point( m.LParam.ToInt32() );
-							node = _dialogTree.BaseControl.GetNodeFromPoint( p );      
+							node = _dialogTree.Tree.GetNodeFromPoint( p );      
 
 							ClearSelection();
 							if( node != null )
 							{
-								_dialogTree.HandleNodeClicked( node );
+								_dialogTree.SelectTreeNode( node );
 
 								// Now we have to check to see if we should expand or collapse
 								// the node.
@@ -473,7 +473,7 @@ namespace Brivelin.CyGUI.Base.Design
 							return;
 						}
 
-						case (int)User32Api.WinMessages.WM_MOUSEMOVE:
+						case (int)User32Api.WM_MOUSEMOVE:
 						{
 							if( _mouseDownNode && _dragPageNode != null )
 							{
@@ -504,18 +504,18 @@ namespace Brivelin.CyGUI.Base.Design
 							return;
 						}
 
-						case (int)User32Api.WinMessages.WM_LBUTTONUP:
+						case (int)User32Api.WM_LBUTTONUP:
 						{
 							if( _down )
 							{
 								if( _dragPageNode != null )
 								{
-									User32Api.MK		keystate = (User32Api.MK)(m.WParam.ToInt32());
+									int		keystate = m.WParam.ToInt32();
 									bool				dropAsChild;
 
 									// The Ctrl key state at release decides: child of the target,
 									// or placed at the target's index among its siblings.
-									if( ( keystate & User32Api.MK.MK_CONTROL ) != 0 )
+									if( ( keystate & User32Api.MK_CONTROL ) != 0 )
 									{
 										dropAsChild = true;
 									}
@@ -548,19 +548,19 @@ namespace Brivelin.CyGUI.Base.Design
 						}
 
 						// Like left button down, this goes straight to the control.
-						case (int)User32Api.WinMessages.WM_RBUTTONDOWN:
+						case (int)User32Api.WM_RBUTTONDOWN:
 						{
 							BaseWndProc( ref m );
 							return;
 						}
 
-						case (int)User32Api.WinMessages.WM_RBUTTONUP:
+						case (int)User32Api.WM_RBUTTONUP:
 						{
 							p = new System.Drawing.Point( m.LParam.ToInt32() );
 							Point		screenPt = _dialogTree.PointToScreen( p );
-							node = _dialogTree.BaseControl.GetNodeFromPoint( p );      
+							node = _dialogTree.Tree.GetNodeFromPoint( p );      
 
-							_dialogTree.HandleNodeClicked( node );
+							_dialogTree.SelectTreeNode( node );
 
 							ClearSelection();
 							// Coordinates here are screen coordinates, taken from the click
@@ -623,8 +623,8 @@ namespace Brivelin.CyGUI.Base.Design
 		/// </summary>
 		protected override bool GetHitTest( System.Drawing.Point point )
 		{
-			System.Drawing.Point		p = _dialogTree.BaseControl.PointToClient( point );
-			return _dialogTree.BaseControl.Bounds.Contains( p );
+			System.Drawing.Point		p = _dialogTree.Tree.PointToClient( point );
+			return _dialogTree.Tree.Bounds.Contains( p );
 		}
 
 
@@ -654,7 +654,7 @@ namespace Brivelin.CyGUI.Base.Design
 				{
 					// Yes, but is this a child or a sibling that the dragged control will be added
 					// to the tree at?
-					if( ( de.KeyState & (int)User32Api.MK.MK_CONTROL ) != 0 )
+					if( ( de.KeyState & (int)User32Api.MK_CONTROL ) != 0 )
 					{
 						// Child
 						pageNodes = _dropPad.PageNodes;
@@ -770,7 +770,7 @@ namespace Brivelin.CyGUI.Base.Design
 			Point				treeLocation = new Point( de.X, de.Y );
 
 			// Highlight the drop node
-			treeLocation = _dialogTree.BaseControl.PointToClient( treeLocation );
+			treeLocation = _dialogTree.Tree.PointToClient( treeLocation );
 			CyPageNode		newDropPad = _dialogTree.GetPageNodeAt( treeLocation );
 			if( newDropPad != _dropPad )
 			{
@@ -801,17 +801,17 @@ namespace Brivelin.CyGUI.Base.Design
 		{
 			// Page nodes without a tree node are ignored. Un-highlighting restores the inner
 			// tree's colors, not any earlier per-node colors.
-			if( pageNode.Node != null )
+			if( pageNode.CTreeNode != null )
 			{
 				if( hilite )
 				{
-					pageNode.Node.Override.NodeAppearance.BackColor = SystemColors.Highlight;
-					pageNode.Node.Override.NodeAppearance.ForeColor = SystemColors.HighlightText;
+					pageNode.CTreeNode.Override.NodeAppearance.BackColor = SystemColors.Highlight;
+					pageNode.CTreeNode.Override.NodeAppearance.ForeColor = SystemColors.HighlightText;
 				}
 				else
 				{
-					pageNode.Node.Override.NodeAppearance.BackColor = _dialogTree.BaseControl.BackColor;
-					pageNode.Node.Override.NodeAppearance.ForeColor = _dialogTree.BaseControl.ForeColor;
+					pageNode.CTreeNode.Override.NodeAppearance.BackColor = _dialogTree.Tree.BackColor;
+					pageNode.CTreeNode.Override.NodeAppearance.ForeColor = _dialogTree.Tree.ForeColor;
 				}
 			}
 		}
