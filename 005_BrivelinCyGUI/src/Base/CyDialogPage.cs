@@ -39,6 +39,9 @@ namespace Brivelin.CyGUI.Base
 			this.DialogPageChanging += new EventHandler(this.OnDialogPageChanging);
 			this.DialogPageChanged += new EventHandler(this.OnDialogPageChanged);
 			this.DialogPageMayChanged += new EventHandler(this.OnDialogPageMayChanged);
+			this.InitDialogPage += new CyInitDialogEventHandler(this.OnInitDialogPage);
+			this.FinishingDialogPage += new CyFinishDialogEventHandler(this.OnFinishingDialogPage);
+			this.FinishedDialogPage += new CyFinishDialogEventHandler(this.OnFinishedDialogPage);
 		}
 
 #endregion Constructors/Destructor, etc
@@ -567,6 +570,34 @@ namespace Brivelin.CyGUI.Base
 					assumedEventHandler = System.Threading.Interlocked.CompareExchange(ref paFinishedDialogHandler, newEventHandler, oldEventHandler);
 				} while (!Object.ReferenceEquals(assumedEventHandler, oldEventHandler));
 			}
+		}
+
+		/// <summary>
+		/// Fills the controls from the data when the dialog starts.
+		/// </summary>
+		protected virtual void OnInitDialogPage(Object sender, CyInitDialogEventArgs e)
+		{
+			UpdateDialogData(false);
+		}
+
+		/// <summary>
+		/// On OK a pending edit is read back first; invalid data keeps the dialog open.
+		/// </summary>
+		protected virtual void OnFinishingDialogPage(Object sender, CyFinishDialogEventArgs e)
+		{
+			if (e.Result != DialogResult.OK)
+			{
+				return;
+			}
+			OnDialogPageMayChanged(sender, e);
+			if (paDialogData != null && !paDialogData.Validated)
+			{
+				e.Cancel = true;
+			}
+		}
+
+		protected virtual void OnFinishedDialogPage(Object sender, CyFinishDialogEventArgs e)
+		{
 		}
 
 		protected void OnDialogPageChanging(Object sender, EventArgs e)
