@@ -141,7 +141,7 @@ namespace Brivelin.CyGUI.Controls
 			switch ( category )
 				{
 				case CatalogCategoryType.Objects:
-					ret = IOManager.IORegistry[CyFileType.Scene];
+					ret = IOManager.IORegistry[CyFileType.Object];
 					break;
 				
 				case CatalogCategoryType.AECElements:
@@ -153,11 +153,11 @@ namespace Brivelin.CyGUI.Controls
 					break;
 				
 				case CatalogCategoryType.Projects:
-					ret = IOManager.IORegistry[CyFileType.Project];
+					ret = IOManager.IORegistry[CyFileType.Document];
 					break;
 				
 				case CatalogCategoryType.Graphics2D:
-					ret = IOManager.IORegistry[CyFileType.Graphic2D];
+					ret = IOManager.IORegistry[CyFileType.Graphics2D];
 					break;
 
 				case CatalogCategoryType.Patterns:
@@ -207,8 +207,8 @@ namespace Brivelin.CyGUI.Controls
 			switch ( category )
 				{
 				case CatalogCategoryType.Objects:
-					pli = IOManager.IORegistry[CyFileType.Scene].DefaultPaths.GetDefaultPathListItem();
-					FilterList = IOManager.IORegistry[CyFileType.Scene].LoadableFileTypes;
+					pli = IOManager.IORegistry[CyFileType.Object].DefaultPaths.GetDefaultPathListItem();
+					FilterList = IOManager.IORegistry[CyFileType.Object].LoadableFileTypes;
 					break;
 				
 				case CatalogCategoryType.Materials:
@@ -223,14 +223,14 @@ namespace Brivelin.CyGUI.Controls
 					break;
 				
 				case CatalogCategoryType.Projects:
-					pli = IOManager.IORegistry[CyFileType.Project].DefaultPaths.GetDefaultPathListItem();
-					FilterList = IOManager.IORegistry[CyFileType.Project].LoadableFileTypes;
+					pli = IOManager.IORegistry[CyFileType.Document].DefaultPaths.GetDefaultPathListItem();
+					FilterList = IOManager.IORegistry[CyFileType.Document].LoadableFileTypes;
 					break;
 				
 				case CatalogCategoryType.Backgrounds:
 					// The category lookup can fail; the filter is still set, but with no path the
 					// method returns early below.
-					IFileTypeCategory ftcBG = IOManager.IOCategories[ (FileTypeCategoryType)FileTypeCategoryType.Background ];
+					IFileTypeCategory ftcBG = IOManager.IOCategories[ (FileTypeCategoryType)FileTypeCategoryType.Backgrounds ];
 					if ( ftcBG != null )
 						pli = ftcBG.DefaultPaths.GetDefaultPathListItem();
 					FilterList = IOManager.IORegistry[CyFileType.Texture].LoadableFileTypes;
@@ -244,8 +244,8 @@ namespace Brivelin.CyGUI.Controls
 					break;
 
 				case CatalogCategoryType.Graphics2D:
-					pli = IOManager.IORegistry[CyFileType.Graphic2D].DefaultPaths.GetDefaultPathListItem();
-					FilterList = IOManager.IORegistry[CyFileType.Graphic2D].LoadableFileTypes;	
+					pli = IOManager.IORegistry[CyFileType.Graphics2D].DefaultPaths.GetDefaultPathListItem();
+					FilterList = IOManager.IORegistry[CyFileType.Graphics2D].LoadableFileTypes;	
 					break;
 
 				case CatalogCategoryType.Patterns:

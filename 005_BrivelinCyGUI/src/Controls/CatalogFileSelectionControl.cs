@@ -32,7 +32,7 @@ namespace Brivelin.CyGUI.Controls
 			InitializeComponent();
 
 			// Reads the saved check box state; a missing category, option or value means checked.
-			string configCatName = GlobalConfig.GetCategoryName( CyConfigCategoryType.User, this );
+			string configCatName = GlobalConfig.GetCategoryName( CyConfigCategoryType.DefaultData, this );
 
 			CyConfigCategory configCat;
 
@@ -40,7 +40,7 @@ namespace Brivelin.CyGUI.Controls
 				
 			if ( configCat != null )
 				{
-				CyConfigOption option = configCat.Options[ Strings.GUI_FileSelectionControl_UseObjectSizeOptionName ];
+				CyConfigOption option = configCat.Options[ ResourceHelper.GetString("GUI_FileSelectionControl_UseObjectSizeOptionName") ];
 
 				if ( option != null && option.Value != null )
 					chkUseObjectSize.Checked = (bool)option.Value;
@@ -98,7 +98,7 @@ namespace Brivelin.CyGUI.Controls
 				// only AECElements and Objects allow it. Set Category after FileTypeCategory,
 				// since this reads FileTypeCategory at the time it runs.
 				if ( m_CatalogCategoryListView.FileTypeCategory != null )
-					allowUseObjectSizeChange = ( m_CatalogCategoryListView.FileTypeCategory.Flags & FileTypeCategoryFlags.AllowsObjectSizeChange ) != 0;
+					allowUseObjectSizeChange = ( m_CatalogCategoryListView.FileTypeCategory.Flags & Brivelin.PrilaZo.IO.FileTypeCategoryFlags.AllowUseObjectSize ) != 0;
 				else
 					allowUseObjectSizeChange = m_CatalogCategoryListView.Category == CatalogCategoryType.AECElements || m_CatalogCategoryListView.Category == CatalogCategoryType.Objects;
 				}
@@ -144,7 +144,7 @@ namespace Brivelin.CyGUI.Controls
 		/// </summary>
 		private void chkUseObjectSize_CheckedChanged(object sender, System.EventArgs e)
 			{
-			string configCatName = GlobalConfig.GetCategoryName( CyConfigCategoryType.User, this );
+			string configCatName = GlobalConfig.GetCategoryName( CyConfigCategoryType.DefaultData, this );
 
 			CyConfigCategory configCat;
 
@@ -152,7 +152,7 @@ namespace Brivelin.CyGUI.Controls
 				
 			if ( configCat != null )
 				{
-				CyConfigOption option = configCat.Options[ Strings.GUI_FileSelectionControl_UseObjectSizeOptionName, true ];
+				CyConfigOption option = configCat.Options[ ResourceHelper.GetString("GUI_FileSelectionControl_UseObjectSizeOptionName"), true ];
 
 				if ( option != null )
 					option.Value = chkUseObjectSize.Checked;
