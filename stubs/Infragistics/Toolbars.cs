@@ -1,5 +1,6 @@
 // Stand-in for Infragistics.Win.UltraWinToolbars: tools, ribbon tabs and groups, and an application menu, shown with
-// Windows Forms controls (a tab control of button groups and a drop-down menu) in the top dock area.
+// Windows Forms controls (a tab control of button groups and a drop-down menu) in the top dock area; without a
+// ribbon, the classic toolbars show there as tool strips, one a docked row.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -13,11 +14,13 @@ namespace Infragistics.Win.UltraWinToolbars
     public enum RibbonDisplayMode { Default, ShowCaptionAndDescriptionOnToolsWhereAppropriate }
     public enum RibbonToolSize { Default, ImageOnly, Normal, Large }
     public enum ToolDisplayStyle { Default, ImageOnlyOnToolbars, TextOnlyAlways, TextOnlyInMenus, ImageAndText, ImageAndTextOnLeft }
+    public enum RuntimeCustomizationOptions { Default, None, AllowAll }
     public enum ToolbarStyle { Default, Office2000, OfficeXP, Office2003, VisualStudio2005, Office2007, Office2010, Office2013, WindowsVista }
 
     public class AppearancesHolder
     {
         public Appearance Appearance { get; set; } = new Appearance();
+        public Appearance AppearanceOnToolbar { get; set; }
     }
 
     /// <summary>What all instances of one tool (one key) share.</summary>
@@ -30,6 +33,8 @@ namespace Infragistics.Win.UltraWinToolbars
         public bool Visible { get { return visible; } set { visible = value; Changed(); } }
         public bool Enabled { get { return enabled; } set { enabled = value; Changed(); } }
         public string ToolTipText { get; set; }
+        public string CustomizerCaption { get; set; }
+        public int Width { get; set; }
         public string StatusText { get; set; }
         public string Category { get; set; }
         public ToolDisplayStyle DisplayStyle { get; set; }
@@ -48,6 +53,7 @@ namespace Infragistics.Win.UltraWinToolbars
         public RibbonToolSize MaximumSizeOnRibbon { get; set; }
         public string Caption { get; set; }
         public bool Visible { get; set; } = true;
+        public int Width { get; set; }
     }
 
     /// <summary>A tool. Placings of a tool carry its key; their shared properties are those of the tool of that key
@@ -82,6 +88,18 @@ namespace Infragistics.Win.UltraWinToolbars
     public class StateButtonTool : ButtonTool
     {
         public StateButtonTool(string key) : base(key) { }
+    }
+
+    public class LabelTool : ToolBase
+    {
+        public LabelTool(string key) : base(key) { }
+    }
+
+    /// <summary>A tool that shows a control of the form on the toolbar.</summary>
+    public class ControlContainerTool : ToolBase
+    {
+        public ControlContainerTool(string key) : base(key) { }
+        public Control Control { get; set; }
     }
 
     public class PopupMenuTool : ToolBase
@@ -187,6 +205,34 @@ namespace Infragistics.Win.UltraWinToolbars
         public RibbonTab SelectedTab { get; set; }
     }
 
+    /// <summary>A classic toolbar: its tools in a row, placed by docked row and column.</summary>
+    public class UltraToolbar
+    {
+        private bool visible = true;
+        internal UltraToolbarsManager Manager;
+        public UltraToolbar(string key) { Key = key; Tools = new ToolsCollection(() => Manager); }
+        public string Key { get; set; }
+        public string Text { get; set; }
+        public int DockedColumn { get; set; }
+        public int DockedRow { get; set; }
+        public bool IsMainMenuBar { get; set; }
+        public bool Visible { get { return visible; } set { visible = value; Manager?.RequestRefresh(); } }
+        public ToolsCollection Tools { get; }
+    }
+
+    public class ToolbarsCollection : List<UltraToolbar>
+    {
+        internal UltraToolbarsManager Manager;
+        public UltraToolbar this[string key] { get { return Find(t => t.Key == key); } }
+        public new void Add(UltraToolbar t) { t.Manager = Manager; foreach (var tool in t.Tools) tool.Manager = tool.Manager ?? Manager; base.Add(t); Manager?.RequestRefresh(); }
+        public new void AddRange(IEnumerable<UltraToolbar> toolbars) { foreach (var t in toolbars) Add(t); }
+    }
+
+    public class ToolbarSettings
+    {
+        public DefaultableBoolean AllowCustomize { get; set; }
+    }
+
     public class ToolClickEventArgs : EventArgs
     {
         public ToolClickEventArgs(ToolBase tool, object listToolItem) { Tool = tool; ListToolItem = listToolItem; }
@@ -199,7 +245,12 @@ namespace Infragistics.Win.UltraWinToolbars
     public class UltraToolbarsManager : Component, ISupportInitialize
     {
         private readonly List<UltraToolbarsDockArea> areas = new List<UltraToolbarsDockArea>();
-        public UltraToolbarsManager() { Tools = new ToolsCollection(() => this); Ribbon = new Ribbon(this); }
+        public UltraToolbarsManager() { Tools = new ToolsCollection(() => this); Ribbon = new Ribbon(this); Toolbars = new ToolbarsCollection { Manager = this }; }
+        public ToolbarsCollection Toolbars { get; }
+        public ToolbarSettings ToolbarSettings { get; } = new ToolbarSettings();
+        public DefaultableBoolean AlwaysShowMenusExpanded { get; set; }
+        public RuntimeCustomizationOptions RuntimeCustomizationOptions { get; set; }
+        public bool ShowQuickCustomizeButton { get; set; }
         public UltraToolbarsManager(IContainer container) : this() { container?.Add(this); }
         public ToolsCollection Tools { get; }
         public Ribbon Ribbon { get; }
@@ -261,6 +312,8 @@ namespace Infragistics.Win.UltraWinToolbars
 
         private bool ShowsRibbon { get { return manager != null && position == DockedPosition.Top && manager.Visible && manager.Ribbon.Visible; } }
 
+        private bool ShowsToolbars { get { return manager != null && position == DockedPosition.Top && manager.Visible && !manager.Ribbon.Visible && manager.Toolbars.Exists(t => t.Visible); } }
+
         internal void RequestRefresh()
         {
             if (refreshPending) return;
@@ -278,6 +331,11 @@ namespace Infragistics.Win.UltraWinToolbars
         private void Rebuild()
         {
             refreshPending = false;
+            if (ShowsToolbars)
+            {
+                BuildToolbars();
+                return;
+            }
             if (!ShowsRibbon)
             {
                 Controls.Clear();
@@ -317,6 +375,67 @@ namespace Infragistics.Win.UltraWinToolbars
             Controls.Add(menuStrip);
             Height = 150;
             ResumeLayout();
+        }
+
+        /// <summary>One tool strip a docked row, top row first; the toolbars of a row follow their docked columns.</summary>
+        private void BuildToolbars()
+        {
+            SuspendLayout();
+            Controls.Clear();
+            var bars = manager.Toolbars.FindAll(t => t.Visible);
+            bars.Sort((a, b) => a.DockedRow != b.DockedRow ? a.DockedRow.CompareTo(b.DockedRow) : a.DockedColumn.CompareTo(b.DockedColumn));
+            var rows = new List<ToolStrip>();
+            int row = int.MinValue;
+            foreach (var bar in bars)
+            {
+                if (rows.Count == 0 || bar.DockedRow != row)
+                {
+                    rows.Add(new ToolStrip { Dock = DockStyle.Top, GripStyle = ToolStripGripStyle.Hidden, ImageList = manager.ImageListSmall });
+                    row = bar.DockedRow;
+                }
+                var strip = rows[rows.Count - 1];
+                if (strip.Items.Count > 0) strip.Items.Add(new ToolStripSeparator());
+                foreach (var t in bar.Tools)
+                {
+                    var shared = SharedOf(t);
+                    if (!shared.Visible || !t.InstanceProps.Visible) continue;
+                    if (t.InstanceProps.IsFirstInGroup && strip.Items.Count > 0 && !(strip.Items[strip.Items.Count - 1] is ToolStripSeparator))
+                        strip.Items.Add(new ToolStripSeparator());
+                    strip.Items.Add(BuildItem(t, shared));
+                }
+            }
+            int height = 0;
+            for (int i = rows.Count - 1; i >= 0; i--) { Controls.Add(rows[i]); height += rows[i].PreferredSize.Height; }
+            Height = height;
+            ResumeLayout();
+        }
+
+        private ToolStripItem BuildItem(ToolBase t, SharedProps shared)
+        {
+            var root = manager.Tools[t.Key] ?? t;
+            var container = (t as ControlContainerTool)?.Control != null ? (ControlContainerTool)t : root as ControlContainerTool;
+            if (container != null && container.Control != null)
+            {
+                var host = new ToolStripControlHost(container.Control) { ToolTipText = shared.ToolTipText, AutoSize = false };
+                int width = t.InstanceProps.Width > 0 ? t.InstanceProps.Width : shared.Width > 0 ? shared.Width : container.Control.Width;
+                host.Size = new Size(width, container.Control.Height);
+                return host;
+            }
+            var image = ImageOf(shared, false) ?? shared.AppearancesSmall.AppearanceOnToolbar?.GetImage(manager.ImageListSmall);
+            bool imageOnly = image != null && (shared.DisplayStyle == ToolDisplayStyle.Default || shared.DisplayStyle == ToolDisplayStyle.ImageOnlyOnToolbars);
+            if (root is LabelTool)
+            {
+                return new ToolStripLabel(shared.Caption, image) { DisplayStyle = imageOnly ? ToolStripItemDisplayStyle.Image : ToolStripItemDisplayStyle.ImageAndText, ToolTipText = shared.ToolTipText };
+            }
+            var button = new ToolStripButton(shared.Caption, image)
+            {
+                DisplayStyle = imageOnly ? ToolStripItemDisplayStyle.Image : ToolStripItemDisplayStyle.ImageAndText,
+                ToolTipText = shared.ToolTipText ?? shared.Caption,
+                Enabled = shared.Enabled,
+                Checked = root.Checked
+            };
+            button.Click += (s, e) => manager.OnToolClick(root);
+            return button;
         }
 
         private bool HasVisible(ToolsCollection tools) { return tools.Exists(t => SharedOf(t).Visible); }
