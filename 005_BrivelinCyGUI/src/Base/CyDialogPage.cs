@@ -39,6 +39,9 @@ namespace Brivelin.CyGUI.Base
 			this.DialogPageChanging += new EventHandler(this.OnDialogPageChanging);
 			this.DialogPageChanged += new EventHandler(this.OnDialogPageChanged);
 			this.DialogPageMayChanged += new EventHandler(this.OnDialogPageMayChanged);
+			this.InitDialogPage += new CyInitDialogEventHandler(this.OnInitDialogPage);
+			this.FinishingDialogPage += new CyFinishDialogEventHandler(this.OnFinishingDialogPage);
+			this.FinishedDialogPage += new CyFinishDialogEventHandler(this.OnFinishedDialogPage);
 		}
 
 #endregion Constructors/Destructor, etc
@@ -118,10 +121,10 @@ namespace Brivelin.CyGUI.Base
 					{
 						// On unbinding, this page's own child collection is removed from the old
 						// node, so PageNodes falls back to the page-local collection again.
-						oldPageNode.PageNodes.Remove(paPageNodes);
+						foreach (CyPageNode pageNode in paPageNodes) { if (oldPageNode.PageNodes.Contains(pageNode)) oldPageNode.PageNodes.Remove(pageNode); }
 					}
 				}
-				if (oldPageNode == null || oldPageNode.DynamicPageNodes)
+				if (oldPageNode == null || oldPageNode.isDynamicallyAdded)
 				{
 					// Shared pages never copy their child nodes onto the assigned node, even when
 					// it is the first or a dynamic one.
@@ -341,20 +344,20 @@ namespace Brivelin.CyGUI.Base
 				isChecked = value;
 				// Only writes the check state when it differs, so the tree's check-changed
 				// notification is not raised again for a state it already has.
-				if (paPageNode != null && paPageNode.Node != null)
+				if (paPageNode != null && paPageNode.CTreeNode != null)
 				{
 					if (isChecked)
 					{
-						if (paPageNode.Node.CheckedState != CheckState.Checked)
+						if (paPageNode.CTreeNode.CheckedState != CheckState.Checked)
 						{
-							paPageNode.Node.CheckedState = CheckState.Checked;
+							paPageNode.CTreeNode.CheckedState = CheckState.Checked;
 						}
 					}
 					else
 					{
-						if (paPageNode.Node.CheckedState != CheckState.Unchecked)
+						if (paPageNode.CTreeNode.CheckedState != CheckState.Unchecked)
 						{
-							paPageNode.Node.CheckedState = CheckState.Unchecked;
+							paPageNode.CTreeNode.CheckedState = CheckState.Unchecked;
 						}
 					}
 				}
@@ -366,6 +369,21 @@ namespace Brivelin.CyGUI.Base
 			get
 			{
 				return paDialogData;
+			}
+		}
+
+		/// <summary>
+		/// True once this page's data has been applied to its parent object.
+		/// </summary>
+		internal Boolean IsDataObjectInitialized
+		{
+			get
+			{
+				return isDataObjectInitialized;
+			}
+			set
+			{
+				isDataObjectInitialized = value;
 			}
 		}
 
@@ -554,6 +572,34 @@ namespace Brivelin.CyGUI.Base
 			}
 		}
 
+		/// <summary>
+		/// Fills the controls from the data when the dialog starts.
+		/// </summary>
+		protected virtual void OnInitDialogPage(Object sender, CyInitDialogEventArgs e)
+		{
+			UpdateDialogData(false);
+		}
+
+		/// <summary>
+		/// On OK a pending edit is read back first; invalid data keeps the dialog open.
+		/// </summary>
+		protected virtual void OnFinishingDialogPage(Object sender, CyFinishDialogEventArgs e)
+		{
+			if (e.Result != DialogResult.OK)
+			{
+				return;
+			}
+			OnDialogPageMayChanged(sender, e);
+			if (paDialogData != null && !paDialogData.Validated)
+			{
+				e.Cancel = true;
+			}
+		}
+
+		protected virtual void OnFinishedDialogPage(Object sender, CyFinishDialogEventArgs e)
+		{
+		}
+
 		protected void OnDialogPageChanging(Object sender, EventArgs e)
 		{
 			// Ignored while no data is bound or while UpdateDialogData is writing values back, so
@@ -577,7 +623,7 @@ namespace Brivelin.CyGUI.Base
 			switch (result)
 			{
 				case UpdateDialogDataResult.DataValidated:
-					paDialogData.On_DialogChanged(e);
+					paDialogData.InvokeEvent(DialogDataEventType.UpdateDialog, null, e);
 					break;
 				case UpdateDialogDataResult.DataInvalid:
 					paDialogData.Validated = false;
@@ -775,7 +821,7 @@ namespace Brivelin.CyGUI.Base
 		{
 			if (sender != null && sender.ParentPageDialog != null)
 			{
-				sender.ParentPageDialog.OnPageActivatedImpl(this, sender, psea);
+				sender.ParentPageDialog.SetSelectionChanged(this, sender, psea);
 			}
 		}
 
@@ -915,7 +961,8 @@ namespace Brivelin.CyGUI.Base
 				{
 					paDialogData.Changing = false;
 					paDialogData.Changed = false;
-					paDialogData.On_DialogApplied(dialogObject);
+					paDialogData.OnFireUpdateDialog((object)dialogObject);
+					isDataObjectInitialized = true;
 				}
 				if (useInitializeUpdate)
 				{
@@ -959,7 +1006,7 @@ namespace Brivelin.CyGUI.Base
 				catch
 				{
 				}
-				String categoryName = paDialogData.GetCategoryName(CyConfigCategoryType.Default);
+				String categoryName = paDialogData.GetCategoryName(CyConfigCategoryType.DefaultDialogData);
 				// The default category is looked up by the data's own category name; the second
 				// argument being true appears to request creation if the category is missing.
 				e.ConfigCategory = GlobalConfig.Categories[categoryName, true];
@@ -1005,7 +1052,7 @@ namespace Brivelin.CyGUI.Base
 					PreviewToolWindow childForm = previewProvider.Preview3D.ParentForm as PreviewToolWindow;
 					if (childForm != null)
 					{
-						childForm.ParentDialogData = previewProvider;
+						childForm.DesignTimePreview = previewProvider;
 					}
 				}
 			}
@@ -1062,7 +1109,7 @@ namespace Brivelin.CyGUI.Base
 				{
 					// UI refresh reshows the selected page through the owning dialog; nothing
 					// happens until the page sits in a container with a parent dialog.
-					PageContainer.ParentPageDialog.ShowSelectedPage();
+					PageContainer.ParentPageDialog.UpdateButtonStates();
 				}
 			}
 		}
@@ -1094,6 +1141,7 @@ namespace Brivelin.CyGUI.Base
 
 		protected Boolean isCheckable;
 		private Boolean isChecked;
+		private Boolean isDataObjectInitialized;
 
 		protected Control initiallyFocusedControl;
 
