@@ -1420,7 +1420,7 @@ public class DocumentManager : IDocumentManager {
 
 	// variables **************************
 
-	internal CyUtil.IO.PreviewInfo projPreviewInfo = null;
+	internal Brivelin.PrilaZo.IO.PreviewInfo projPreviewInfo = null;
 	private static OpenFileDialog openDialog = null;
 	private static SaveFileDialog saveDialog = null;
 

@@ -14,7 +14,6 @@ using Brivelin.DalraVel;
 using System.Collections.Generic;
 using Infragistics.Win.UltraWinTree;
 
-using Csc = Brivelin.CyCore.CoreScriptComponents;
 using Brivelin.PrilaZo;
 
 namespace Brivelin.CyCore

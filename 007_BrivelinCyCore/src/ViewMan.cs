@@ -5,9 +5,6 @@ using Brivelin.CyMath;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Serialization;
 using Brivelin.CyGUI;
-using C = Brivelin.CyGUI.CyGUIConstants;
-using U = Brivelin.CyGUI.CyGUIUtil;
-using L = Brivelin.CyGUI.Local;
 
 namespace Brivelin.CyCore
 {

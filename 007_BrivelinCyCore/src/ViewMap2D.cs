@@ -23,7 +23,6 @@ using Brivelin.CyCore.Printing;
 using Brivelin.CyCore.Settings;
 using Brivelin.CyCore.Serialization;
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.V2D.View2DControl;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Graphics3D;

@@ -161,7 +161,8 @@ namespace Infragistics.Win.UltraWinTree
             AfterSelect?.Invoke(this, new SelectEventArgs(new SelectedNodesCollection(e.Node as UltraTreeNode)));
             RequestImages();
         }
-        protected override void OnAfterCheck(TreeViewEventArgs e) { base.OnAfterCheck(e); AfterCheck?.Invoke(this, new NodeEventArgs(e.Node as UltraTreeNode)); }
+        protected override void OnAfterCheck(TreeViewEventArgs e) { base.OnAfterCheck(e); OnAfterCheck(new NodeEventArgs(e.Node as UltraTreeNode)); }
+        protected virtual void OnAfterCheck(NodeEventArgs e) { AfterCheck?.Invoke(this, e); }
         protected override void OnAfterExpand(TreeViewEventArgs e) { base.OnAfterExpand(e); AfterExpand?.Invoke(this, new NodeEventArgs(e.Node as UltraTreeNode)); RequestImages(); }
         protected override void OnAfterCollapse(TreeViewEventArgs e) { base.OnAfterCollapse(e); AfterCollapse?.Invoke(this, new NodeEventArgs(e.Node as UltraTreeNode)); RequestImages(); }
         protected override void OnHandleCreated(EventArgs e) { base.OnHandleCreated(e); ApplyImages(); }

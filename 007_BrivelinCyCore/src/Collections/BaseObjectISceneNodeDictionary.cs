@@ -6,7 +6,7 @@ using NineRays.Obfuscator;
 namespace Brivelin.CyCore.Collections
 {
 	[Serializable]
-	public partial class BaseObjectISceneNodeDictionary : IBaseObjectISceneNodeDictionary, ICloneable, System.Collections.ICollection, System.Collections.IEnumerable
+	public partial class BaseObjectISceneNodeDictionary : IBaseObjectISceneNodeDictionary, ICloneable, System.Collections.IDictionary, System.Collections.ICollection, System.Collections.IEnumerable
 	{
 		[NotObfuscate]
 		private readonly Data _data;

@@ -6,7 +6,7 @@ using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex;
 
-using UA = Brivelin.PrilaZo.Assets;
+using UA = A.UA;
 
 
 namespace Brivelin.CyCore.Views

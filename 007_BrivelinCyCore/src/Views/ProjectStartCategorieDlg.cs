@@ -8,7 +8,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using Brivelin.CyGUI.Controls;
 
-using UA = Brivelin.PrilaZo.Assets;
+using UA = A.UA;
 
 
 namespace Brivelin.CyCore.Views {
