@@ -1,3 +1,4 @@
+using IUA = A.UA;
 using System;
 
 using Brivelin.CyCore;

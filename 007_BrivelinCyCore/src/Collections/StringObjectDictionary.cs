@@ -25,10 +25,10 @@ namespace Brivelin.CyCore.Collections
 			public void CopyTo(Array array, int index)
 			{
 				if (array == null)
-					throw new ArgumentNullException(Lng.Get(245876));
+					throw new ArgumentNullException(A.UA.L(245876));
 
 				if (array.Rank > 1)
-					throw new ArgumentException(Lng.Get(246964), Lng.Get(245876));
+					throw new ArgumentException(A.UA.L(246964), A.UA.L(245876));
 
 				int count = _count;
 
@@ -36,15 +36,15 @@ namespace Brivelin.CyCore.Collections
 					return;
 
 				if (index < 0)
-					throw new ArgumentOutOfRangeException(Lng.Get(246965), index, Lng.Get(246966));
+					throw new ArgumentOutOfRangeException(A.UA.L(246965), index, A.UA.L(246966));
 
 				if (index >= array.Length)
-					throw new ArgumentException(Lng.Get(246967), Lng.Get(246965));
+					throw new ArgumentException(A.UA.L(246967), A.UA.L(246965));
 
 				// The free room after the index must hold every entry. For example, with 5
 				// entries, an array of length 8 and index 4, only 4 slots remain, so this throws.
 				if (count > array.Length - index)
-					throw new ArgumentException(Lng.Get(246968), Lng.Get(245876));
+					throw new ArgumentException(A.UA.L(246968), A.UA.L(245876));
 			}
 
 			#endregion
@@ -288,7 +288,7 @@ namespace Brivelin.CyCore.Collections
 					// This checks against the live count, so reading before MoveNext, after the
 					// end, or after entries were removed throws instead of reading stale slots.
 					if (_index < 0 || _index >= _data._count)
-						throw new System.InvalidOperationException(Lng.Get(119987));
+						throw new System.InvalidOperationException(A.UA.L(119987));
 
 					return new StringObjectPair(_data._keys[_index], _data._values[_index]);
 				}
@@ -315,7 +315,7 @@ namespace Brivelin.CyCore.Collections
 				get
 				{
 					if (_index < 0 || _index >= _data._count)
-						throw new System.InvalidOperationException(Lng.Get(119987));
+						throw new System.InvalidOperationException(A.UA.L(119987));
 
 					return _data._keys[_index];
 				}
@@ -342,7 +342,7 @@ namespace Brivelin.CyCore.Collections
 				get
 				{
 					if (_index < 0 || _index >= _data._count)
-						throw new System.InvalidOperationException(Lng.Get(119987));
+						throw new System.InvalidOperationException(A.UA.L(119987));
 
 					return _data._values[_index];
 				}
@@ -371,7 +371,7 @@ namespace Brivelin.CyCore.Collections
 			public bool MoveNext()
 			{
 				if (_count != _data._count)
-					throw new System.InvalidOperationException(Lng.Get(119988));
+					throw new System.InvalidOperationException(A.UA.L(119988));
 
 				return ++_index < _count;
 			}
@@ -434,7 +434,7 @@ namespace Brivelin.CyCore.Collections
 				}
 				set
 				{
-					throw new System.NotSupportedException(Lng.Get(119984));
+					throw new System.NotSupportedException(A.UA.L(119984));
 				}
 			}
 
@@ -474,7 +474,7 @@ namespace Brivelin.CyCore.Collections
 				}
 				set
 				{
-					throw new System.NotSupportedException(Lng.Get(119984));
+					throw new System.NotSupportedException(A.UA.L(119984));
 				}
 			}
 
@@ -488,7 +488,7 @@ namespace Brivelin.CyCore.Collections
 
 			public override int Add(StringObjectPair entry)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -497,7 +497,7 @@ namespace Brivelin.CyCore.Collections
 
 			public override void AddRange(StringObjectDictionary collection)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -506,7 +506,7 @@ namespace Brivelin.CyCore.Collections
 
 			public override void AddRange(StringObjectPair[] array)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -515,7 +515,7 @@ namespace Brivelin.CyCore.Collections
 
 			public override void Clear()
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -535,7 +535,7 @@ namespace Brivelin.CyCore.Collections
 
 			public override void Insert(int index, StringObjectPair entry)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -544,7 +544,7 @@ namespace Brivelin.CyCore.Collections
 
 			public override void RemoveAt(int index)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -553,7 +553,7 @@ namespace Brivelin.CyCore.Collections
 
 			public override void SetByIndex(int index, object value)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -562,7 +562,7 @@ namespace Brivelin.CyCore.Collections
 
 			public override int SetByKey(string key, object value)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -571,7 +571,7 @@ namespace Brivelin.CyCore.Collections
 
 			public override void TrimToSize()
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -637,7 +637,7 @@ namespace Brivelin.CyCore.Collections
 
 			public int Add(string key)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -646,7 +646,7 @@ namespace Brivelin.CyCore.Collections
 
 			public void Clear()
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -683,7 +683,7 @@ namespace Brivelin.CyCore.Collections
 
 			public void Remove(string key)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -703,16 +703,16 @@ namespace Brivelin.CyCore.Collections
 				get
 				{
 					if (index < 0)
-						throw new System.ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(246966));
+						throw new System.ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(246966));
 
 					if (index >= _data._count)
-						throw new System.ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(115280));
+						throw new System.ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(115280));
 
 					return _data._keys[index];
 				}
 				set
 				{
-					throw new System.NotSupportedException(Lng.Get(119984));
+					throw new System.NotSupportedException(A.UA.L(119984));
 				}
 			}
 
@@ -735,7 +735,7 @@ namespace Brivelin.CyCore.Collections
 
 			public void Insert(int index, string key)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -744,7 +744,7 @@ namespace Brivelin.CyCore.Collections
 
 			public void RemoveAt(int index)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -767,7 +767,7 @@ namespace Brivelin.CyCore.Collections
 				}
 				set
 				{
-					throw new System.NotSupportedException(Lng.Get(119984));
+					throw new System.NotSupportedException(A.UA.L(119984));
 				}
 			}
 
@@ -793,7 +793,7 @@ namespace Brivelin.CyCore.Collections
 
 			int System.Collections.IList.Add(object value)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -820,7 +820,7 @@ namespace Brivelin.CyCore.Collections
 
 			void System.Collections.IList.Insert(int index, object value)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -829,7 +829,7 @@ namespace Brivelin.CyCore.Collections
 
 			void System.Collections.IList.Remove(object value)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -947,7 +947,7 @@ namespace Brivelin.CyCore.Collections
 				get
 				{
 					if (_index < 0 || _index >= _data._count)
-						throw new System.InvalidOperationException(Lng.Get(119987));
+						throw new System.InvalidOperationException(A.UA.L(119987));
 					return _data._keys[_index];
 				}
 			}
@@ -983,7 +983,7 @@ namespace Brivelin.CyCore.Collections
 			public bool MoveNext()
 			{
 				if (_count != _data._count)
-					throw new System.InvalidOperationException(Lng.Get(119988));
+					throw new System.InvalidOperationException(A.UA.L(119988));
 
 				return ++_index < _count;
 			}
@@ -1073,7 +1073,7 @@ namespace Brivelin.CyCore.Collections
 
 			public int Add(object value)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -1082,7 +1082,7 @@ namespace Brivelin.CyCore.Collections
 
 			public void Clear()
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -1118,7 +1118,7 @@ namespace Brivelin.CyCore.Collections
 
 			public void Remove(object value)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -1138,16 +1138,16 @@ namespace Brivelin.CyCore.Collections
 				get
 				{
 					if (index < 0)
-						throw new System.ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(246966));
+						throw new System.ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(246966));
 
 					if (index >= _data._count)
-						throw new System.ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(115280));
+						throw new System.ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(115280));
 
 					return _data._values[index];
 				}
 				set
 				{
-					throw new System.NotSupportedException(Lng.Get(119984));
+					throw new System.NotSupportedException(A.UA.L(119984));
 				}
 			}
 
@@ -1170,7 +1170,7 @@ namespace Brivelin.CyCore.Collections
 
 			public void Insert(int index, object value)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -1179,7 +1179,7 @@ namespace Brivelin.CyCore.Collections
 
 			public void RemoveAt(int index)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -1203,7 +1203,7 @@ namespace Brivelin.CyCore.Collections
 				}
 				set
 				{
-					throw new System.NotSupportedException(Lng.Get(119984));
+					throw new System.NotSupportedException(A.UA.L(119984));
 				}
 			}
 
@@ -1229,7 +1229,7 @@ namespace Brivelin.CyCore.Collections
 
 			int System.Collections.IList.Add(object value)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -1256,7 +1256,7 @@ namespace Brivelin.CyCore.Collections
 
 			void System.Collections.IList.Insert(int index, object value)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -1265,7 +1265,7 @@ namespace Brivelin.CyCore.Collections
 
 			void System.Collections.IList.Remove(object value)
 			{
-				throw new System.NotSupportedException(Lng.Get(119984));
+				throw new System.NotSupportedException(A.UA.L(119984));
 			}
 
 			#endregion
@@ -1381,7 +1381,7 @@ namespace Brivelin.CyCore.Collections
 				get
 				{
 					if (_index < 0 || _index >= _data._count)
-						throw new System.InvalidOperationException(Lng.Get(119987));
+						throw new System.InvalidOperationException(A.UA.L(119987));
 					return _data._values[_index];
 				}
 			}
@@ -1417,7 +1417,7 @@ namespace Brivelin.CyCore.Collections
 			public bool MoveNext()
 			{
 				if (_count != _data._count)
-					throw new System.InvalidOperationException(Lng.Get(119988));
+					throw new System.InvalidOperationException(A.UA.L(119988));
 
 				return ++_index < _count;
 			}
@@ -1477,7 +1477,7 @@ namespace Brivelin.CyCore.Collections
 		public StringObjectDictionary(int capacity)
 		{
 			if (capacity < 0)
-				throw new ArgumentOutOfRangeException(Lng.Get(246929), capacity, Lng.Get(246966));
+				throw new ArgumentOutOfRangeException(A.UA.L(246929), capacity, A.UA.L(246966));
 
 			_data = new IT();
 			_data._keys = new string[capacity];
@@ -1495,7 +1495,7 @@ namespace Brivelin.CyCore.Collections
 		public StringObjectDictionary(StringObjectDictionary collection)
 		{
 			if (collection == null)
-				throw new ArgumentNullException(Lng.Get(245879));
+				throw new ArgumentNullException(A.UA.L(245879));
 
 			_data = new IT();
 			_data._keys = new string[collection.Count];
@@ -1510,7 +1510,7 @@ namespace Brivelin.CyCore.Collections
 		public StringObjectDictionary(StringObjectPair[] array)
 		{
 			if (array == null)
-				throw new ArgumentNullException(Lng.Get(245876));
+				throw new ArgumentNullException(A.UA.L(245876));
 
 			_data = new IT();
 			_data._keys = new string[array.Length];
@@ -1549,7 +1549,7 @@ namespace Brivelin.CyCore.Collections
 				// Shrinking below the number of entries would drop entries, so it is rejected.
 				// Setting it to 0 with no entries gives capacity 16.
 				if (value < _data._count)
-					throw new ArgumentOutOfRangeException(Lng.Get(119986), value, Lng.Get(119983));
+					throw new ArgumentOutOfRangeException(A.UA.L(119986), value, A.UA.L(119983));
 
 				_data.SetCapacity(value);
 			}
@@ -1612,10 +1612,10 @@ namespace Brivelin.CyCore.Collections
 			get
 			{
 				if (index < 0)
-					throw new ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(246966));
+					throw new ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(246966));
 
 				if (index >= _data._count)
-					throw new ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(115280));
+					throw new ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(115280));
 
 				return new StringObjectPair(_data._keys[index], _data._values[index]);
 			}
@@ -1623,10 +1623,10 @@ namespace Brivelin.CyCore.Collections
 			set
 			{
 				if (index < 0)
-					throw new ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(246966));
+					throw new ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(246966));
 
 				if (index >= _data._count)
-					throw new ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(115280));
+					throw new ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(115280));
 
 				_data._keys[index] = value.Key;
 				_data._values[index] = value.Value;
@@ -1710,7 +1710,7 @@ namespace Brivelin.CyCore.Collections
 		public static StringObjectDictionary ReadOnly(StringObjectDictionary collection)
 		{
 			if (collection == null)
-				throw new ArgumentNullException(Lng.Get(245879));
+				throw new ArgumentNullException(A.UA.L(245879));
 
 			return new StringObjectDictionary.ET(collection._data);
 		}
@@ -1744,7 +1744,7 @@ namespace Brivelin.CyCore.Collections
 		public int Add(string key, object value)
 		{
 			if (key == null)
-				throw new ArgumentNullException(Lng.Get(246968));
+				throw new ArgumentNullException(A.UA.L(246968));
 
 			return Add(new StringObjectPair(key, value));
 		}
@@ -1765,7 +1765,7 @@ namespace Brivelin.CyCore.Collections
 		public virtual void AddRange(StringObjectDictionary collection)
 		{
 			if (collection == null)
-				throw new ArgumentNullException(Lng.Get(245879));
+				throw new ArgumentNullException(A.UA.L(245879));
 
 			// The source count is read before growing, so passing this same dictionary appends its
 			// original entries exactly once. Its arrays are read only after EnsureCapacity has
@@ -1793,7 +1793,7 @@ namespace Brivelin.CyCore.Collections
 		public virtual void AddRange(StringObjectPair[] array)
 		{
 			if (array == null)
-				throw new ArgumentNullException(Lng.Get(245876));
+				throw new ArgumentNullException(A.UA.L(245876));
 
 			int cnt = array.Length;
 
@@ -1875,7 +1875,7 @@ namespace Brivelin.CyCore.Collections
 		public bool ContainsKey(string key)
 		{
 			if (key == null)
-				throw new ArgumentNullException(Lng.Get(246968));
+				throw new ArgumentNullException(A.UA.L(246968));
 
 			return 0 <= _data.IndexOfKey(key);
 		}
@@ -1937,10 +1937,10 @@ namespace Brivelin.CyCore.Collections
 		public object GetByIndex(int index)
 		{
 			if (index < 0)
-				throw new ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(246966));
+				throw new ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(246966));
 
 			if (index >= _data._count)
-				throw new ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(115280));
+				throw new ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(115280));
 
 			return _data._values[index];
 		}
@@ -1956,7 +1956,7 @@ namespace Brivelin.CyCore.Collections
 		public object GetByKey(string key)
 		{
 			if (key == null)
-				throw new ArgumentNullException(Lng.Get(246968));
+				throw new ArgumentNullException(A.UA.L(246968));
 
 			int index = _data.IndexOfKey(key);
 
@@ -1991,10 +1991,10 @@ namespace Brivelin.CyCore.Collections
 		public string GetKey(int index)
 		{
 			if (index < 0)
-				throw new ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(246966));
+				throw new ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(246966));
 
 			if (index >= _data._count)
-				throw new ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(115280));
+				throw new ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(115280));
 
 			return _data._keys[index];
 		}
@@ -2074,7 +2074,7 @@ namespace Brivelin.CyCore.Collections
 		public int IndexOfKey(string key)
 		{
 			if (key == null)
-				throw new ArgumentNullException(Lng.Get(246968));
+				throw new ArgumentNullException(A.UA.L(246968));
 
 			return _data.IndexOfKey(key);
 		}
@@ -2101,10 +2101,10 @@ namespace Brivelin.CyCore.Collections
 			int size = _data._count;
 
 			if (index < 0)
-				throw new ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(246966));
+				throw new ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(246966));
 
 			if (index > size)
-				throw new ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(246930));
+				throw new ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(246930));
 
 			if (size == _data._keys.Length)
 				_data.EnsureCapacity(size + 1);
@@ -2163,10 +2163,10 @@ namespace Brivelin.CyCore.Collections
 		public virtual void RemoveAt(int index)
 		{
 			if (index < 0)
-				throw new ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(246966));
+				throw new ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(246966));
 
 			if (index >= _data._count)
-				throw new ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(115280));
+				throw new ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(115280));
 
 			// The count is decremented first, so size is the index of the last used slot.
 			// Everything after the removed entry moves down into it.
@@ -2193,10 +2193,10 @@ namespace Brivelin.CyCore.Collections
 		public virtual void SetByIndex(int index, object value)
 		{
 			if (index < 0)
-				throw new ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(246966));
+				throw new ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(246966));
 
 			if (index >= _data._count)
-				throw new ArgumentOutOfRangeException(Lng.Get(104042), index, Lng.Get(115280));
+				throw new ArgumentOutOfRangeException(A.UA.L(104042), index, A.UA.L(115280));
 
 			_data._values[index] = value;
 		}
@@ -2212,7 +2212,7 @@ namespace Brivelin.CyCore.Collections
 		public virtual int SetByKey(string key, object value)
 		{
 			if (key == null)
-				throw new ArgumentNullException(Lng.Get(246968));
+				throw new ArgumentNullException(A.UA.L(246968));
 
 			int index = _data.IndexOfKey(key);
 

@@ -21,7 +21,7 @@ namespace Brivelin.CyCore.Collections
 		{
 			if (capacity < 0)
 			{
-				throw new System.ArgumentOutOfRangeException(41131.L(), capacity, 40641.L());
+				throw new System.ArgumentOutOfRangeException(A.UA.L(41131), capacity, A.UA.L(40641));
 			}
 			_data = new Data();
 			_data.Items = new Brivelin.CyCore.V2D.V2DBoundingBox[capacity];
@@ -30,7 +30,7 @@ namespace Brivelin.CyCore.Collections
 		{
 			if (collection == null)
 			{
-				throw new System.ArgumentNullException(35415.L());
+				throw new System.ArgumentNullException(A.UA.L(35415));
 			}
 			_data = new Data();
 			_data.Items = new Brivelin.CyCore.V2D.V2DBoundingBox[collection.Count];
@@ -40,7 +40,7 @@ namespace Brivelin.CyCore.Collections
 		{
 			if (array == null)
 			{
-				throw new System.ArgumentNullException(40765.L());
+				throw new System.ArgumentNullException(A.UA.L(40765));
 			}
 			_data = new Data();
 			_data.Items = new Brivelin.CyCore.V2D.V2DBoundingBox[array.Length];
@@ -56,7 +56,7 @@ namespace Brivelin.CyCore.Collections
 			{
 				if (value < _data.Count)
 				{
-					throw new System.ArgumentOutOfRangeException(40559.L(), value, 40576.L());
+					throw new System.ArgumentOutOfRangeException(A.UA.L(40559), value, A.UA.L(40576));
 				}
 				_data.SetCapacity(value);
 			}
@@ -114,11 +114,11 @@ namespace Brivelin.CyCore.Collections
 			{
 				if (index < 0)
 				{
-					throw new System.ArgumentOutOfRangeException(9338.L(), index, 40641.L());
+					throw new System.ArgumentOutOfRangeException(A.UA.L(9338), index, A.UA.L(40641));
 				}
 				if (index >= _data.Count)
 				{
-					throw new System.ArgumentOutOfRangeException(9338.L(), index, 40698.L());
+					throw new System.ArgumentOutOfRangeException(A.UA.L(9338), index, A.UA.L(40698));
 				}
 				return _data.Items[index];
 			}
@@ -126,11 +126,11 @@ namespace Brivelin.CyCore.Collections
 			{
 				if (index < 0)
 				{
-					throw new System.ArgumentOutOfRangeException(9338.L(), index, 40641.L());
+					throw new System.ArgumentOutOfRangeException(A.UA.L(9338), index, A.UA.L(40641));
 				}
 				if (index >= _data.Count)
 				{
-					throw new System.ArgumentOutOfRangeException(9338.L(), index, 40698.L());
+					throw new System.ArgumentOutOfRangeException(A.UA.L(9338), index, A.UA.L(40698));
 				}
 				if (_data.IsUnique)
 				{
@@ -179,7 +179,7 @@ namespace Brivelin.CyCore.Collections
 		{
 			if (collection == null)
 			{
-				throw new System.ArgumentNullException(35415.L());
+				throw new System.ArgumentNullException(A.UA.L(35415));
 			}
 			AddRange(collection._data.Items, collection.Count);
 		}
@@ -187,7 +187,7 @@ namespace Brivelin.CyCore.Collections
 		{
 			if (array == null)
 			{
-				throw new System.ArgumentNullException(40765.L());
+				throw new System.ArgumentNullException(A.UA.L(40765));
 			}
 			AddRange(array, array.Length);
 		}
@@ -199,15 +199,15 @@ namespace Brivelin.CyCore.Collections
 		{
 			if (index < 0)
 			{
-				throw new System.ArgumentOutOfRangeException(9338.L(), index, 40641.L());
+				throw new System.ArgumentOutOfRangeException(A.UA.L(9338), index, A.UA.L(40641));
 			}
 			if (count < 0)
 			{
-				throw new System.ArgumentOutOfRangeException(40835.L(), count, 40641.L());
+				throw new System.ArgumentOutOfRangeException(A.UA.L(40835), count, A.UA.L(40641));
 			}
 			if (index + count > _data.Count)
 			{
-				throw new System.ArgumentException(40846.L());
+				throw new System.ArgumentException(A.UA.L(40846));
 			}
 			return System.Array.BinarySearch(_data.Items, index, count, value, comparer);
 		}
@@ -306,11 +306,11 @@ namespace Brivelin.CyCore.Collections
 			int count = _data.Count;
 			if (index < 0)
 			{
-				throw new System.ArgumentOutOfRangeException(9338.L(), index, 40641.L());
+				throw new System.ArgumentOutOfRangeException(A.UA.L(9338), index, A.UA.L(40641));
 			}
 			if (index > count)
 			{
-				throw new System.ArgumentOutOfRangeException(9338.L(), index, 40776.L());
+				throw new System.ArgumentOutOfRangeException(A.UA.L(9338), index, A.UA.L(40776));
 			}
 			if (_data.IsUnique)
 			{
@@ -335,7 +335,7 @@ namespace Brivelin.CyCore.Collections
 		{
 			if (collection == null)
 			{
-				throw new System.ArgumentNullException(35415.L());
+				throw new System.ArgumentNullException(A.UA.L(35415));
 			}
 			return new ZA(collection._data);
 		}
@@ -355,11 +355,11 @@ namespace Brivelin.CyCore.Collections
 		{
 			if (index < 0)
 			{
-				throw new System.ArgumentOutOfRangeException(9338.L(), index, 40641.L());
+				throw new System.ArgumentOutOfRangeException(A.UA.L(9338), index, A.UA.L(40641));
 			}
 			if (index >= _data.Count)
 			{
-				throw new System.ArgumentOutOfRangeException(9338.L(), index, 40698.L());
+				throw new System.ArgumentOutOfRangeException(A.UA.L(9338), index, A.UA.L(40698));
 			}
 			int count = --_data.Count;
 			Brivelin.CyCore.V2D.V2DBoundingBox[] items = _data.Items;
@@ -373,15 +373,15 @@ namespace Brivelin.CyCore.Collections
 		{
 			if (index < 0)
 			{
-				throw new System.ArgumentOutOfRangeException(9338.L(), index, 40641.L());
+				throw new System.ArgumentOutOfRangeException(A.UA.L(9338), index, A.UA.L(40641));
 			}
 			if (count < 0)
 			{
-				throw new System.ArgumentOutOfRangeException(40835.L(), count, 40641.L());
+				throw new System.ArgumentOutOfRangeException(A.UA.L(40835), count, A.UA.L(40641));
 			}
 			if (index + count > _data.Count)
 			{
-				throw new System.ArgumentException(40846.L());
+				throw new System.ArgumentException(A.UA.L(40846));
 			}
 			if (count == 0)
 			{
@@ -405,15 +405,15 @@ namespace Brivelin.CyCore.Collections
 		{
 			if (index < 0)
 			{
-				throw new System.ArgumentOutOfRangeException(9338.L(), index, 40641.L());
+				throw new System.ArgumentOutOfRangeException(A.UA.L(9338), index, A.UA.L(40641));
 			}
 			if (count < 0)
 			{
-				throw new System.ArgumentOutOfRangeException(40835.L(), count, 40641.L());
+				throw new System.ArgumentOutOfRangeException(A.UA.L(40835), count, A.UA.L(40641));
 			}
 			if (index + count > _data.Count)
 			{
-				throw new System.ArgumentException(40846.L());
+				throw new System.ArgumentException(A.UA.L(40846));
 			}
 			if (count > 1 && _data.Count > 1)
 			{
@@ -438,15 +438,15 @@ namespace Brivelin.CyCore.Collections
 		{
 			if (index < 0)
 			{
-				throw new System.ArgumentOutOfRangeException(9338.L(), index, 40641.L());
+				throw new System.ArgumentOutOfRangeException(A.UA.L(9338), index, A.UA.L(40641));
 			}
 			if (count < 0)
 			{
-				throw new System.ArgumentOutOfRangeException(40835.L(), count, 40641.L());
+				throw new System.ArgumentOutOfRangeException(A.UA.L(40835), count, A.UA.L(40641));
 			}
 			if (index + count > _data.Count)
 			{
-				throw new System.ArgumentException(40846.L());
+				throw new System.ArgumentException(A.UA.L(40846));
 			}
 			if (count > 1 && _data.Count > 1)
 			{
@@ -490,7 +490,7 @@ namespace Brivelin.CyCore.Collections
 			{
 				if (IndexOf(items[i]) < i)
 				{
-					throw new System.InvalidOperationException(40933.L());
+					throw new System.InvalidOperationException(A.UA.L(40933));
 				}
 			}
 		}
@@ -498,7 +498,7 @@ namespace Brivelin.CyCore.Collections
 		{
 			if (IndexOf(value) >= 0)
 			{
-				throw new System.NotSupportedException(41024.L());
+				throw new System.NotSupportedException(A.UA.L(41024));
 			}
 		}
 		private void ValidateUnique(Brivelin.CyCore.V2D.V2DBoundingBox value, int index)
@@ -506,7 +506,7 @@ namespace Brivelin.CyCore.Collections
 			int existing = IndexOf(value);
 			if (existing >= 0 && existing != index)
 			{
-				throw new System.NotSupportedException(41024.L());
+				throw new System.NotSupportedException(A.UA.L(41024));
 			}
 		}
 		//-------------------------------------------START-Obfuscation--------------
@@ -538,11 +538,11 @@ namespace Brivelin.CyCore.Collections
 			{
 				if (array == null)
 				{
-					throw new System.ArgumentNullException(40765.L());
+					throw new System.ArgumentNullException(A.UA.L(40765));
 				}
 				if (array.Rank > 1)
 				{
-					throw new System.ArgumentException(127872.L(), 40765.L());
+					throw new System.ArgumentException(A.UA.L(127872), A.UA.L(40765));
 				}
 				if (index == 0 && Count == 0)
 				{
@@ -550,15 +550,15 @@ namespace Brivelin.CyCore.Collections
 				}
 				if (index < 0)
 				{
-					throw new System.ArgumentOutOfRangeException(127945.L(), index, 40641.L());
+					throw new System.ArgumentOutOfRangeException(A.UA.L(127945), index, A.UA.L(40641));
 				}
 				if (index >= array.Length)
 				{
-					throw new System.ArgumentException(127966.L(), 127945.L());
+					throw new System.ArgumentException(A.UA.L(127966), A.UA.L(127945));
 				}
 				if (Count > array.Length - index)
 				{
-					throw new System.ArgumentException(128047.L(), 40765.L());
+					throw new System.ArgumentException(A.UA.L(128047), A.UA.L(40765));
 				}
 			}
 			public void EnsureCapacity(int min)
@@ -604,7 +604,7 @@ namespace Brivelin.CyCore.Collections
 				{
 					if (_index < 0 || _index >= _data.Count)
 					{
-						throw new System.InvalidOperationException(128154.L());
+						throw new System.InvalidOperationException(A.UA.L(128154));
 					}
 					return _data.Items[_index];
 				}
@@ -620,7 +620,7 @@ namespace Brivelin.CyCore.Collections
 			{
 				if (_count != _data.Count)
 				{
-					throw new System.InvalidOperationException(128239.L());
+					throw new System.InvalidOperationException(A.UA.L(128239));
 				}
 				return ++_index < _count;
 			}
@@ -641,7 +641,7 @@ namespace Brivelin.CyCore.Collections
 				}
 				set
 				{
-					throw new System.NotSupportedException(128346.L());
+					throw new System.NotSupportedException(A.UA.L(128346));
 				}
 			}
 			public override bool IsFixedSize
@@ -666,7 +666,7 @@ namespace Brivelin.CyCore.Collections
 				}
 				set
 				{
-					throw new System.NotSupportedException(128346.L());
+					throw new System.NotSupportedException(A.UA.L(128346));
 				}
 			}
 			public override Brivelin.CyCore.V2D.V2DBoundingBox this[int index]
@@ -677,24 +677,24 @@ namespace Brivelin.CyCore.Collections
 				}
 				set
 				{
-					throw new System.NotSupportedException(128346.L());
+					throw new System.NotSupportedException(A.UA.L(128346));
 				}
 			}
 			public override int Add(Brivelin.CyCore.V2D.V2DBoundingBox value)
 			{
-				throw new System.NotSupportedException(128346.L());
+				throw new System.NotSupportedException(A.UA.L(128346));
 			}
 			public override void AddRange(V2DBoundingBoxCollList collection)
 			{
-				throw new System.NotSupportedException(128346.L());
+				throw new System.NotSupportedException(A.UA.L(128346));
 			}
 			public override void AddRange(Brivelin.CyCore.V2D.V2DBoundingBox[] array)
 			{
-				throw new System.NotSupportedException(128346.L());
+				throw new System.NotSupportedException(A.UA.L(128346));
 			}
 			public override void Clear()
 			{
-				throw new System.NotSupportedException(128346.L());
+				throw new System.NotSupportedException(A.UA.L(128346));
 			}
 			public override object Clone()
 			{
@@ -702,39 +702,39 @@ namespace Brivelin.CyCore.Collections
 			}
 			public override void Insert(int index, Brivelin.CyCore.V2D.V2DBoundingBox value)
 			{
-				throw new System.NotSupportedException(128346.L());
+				throw new System.NotSupportedException(A.UA.L(128346));
 			}
 			public override void RemoveAt(int index)
 			{
-				throw new System.NotSupportedException(128346.L());
+				throw new System.NotSupportedException(A.UA.L(128346));
 			}
 			public override void RemoveRange(int index, int count)
 			{
-				throw new System.NotSupportedException(128346.L());
+				throw new System.NotSupportedException(A.UA.L(128346));
 			}
 			public override void Reverse()
 			{
-				throw new System.NotSupportedException(128346.L());
+				throw new System.NotSupportedException(A.UA.L(128346));
 			}
 			public override void Reverse(int index, int count)
 			{
-				throw new System.NotSupportedException(128346.L());
+				throw new System.NotSupportedException(A.UA.L(128346));
 			}
 			public override void Sort()
 			{
-				throw new System.NotSupportedException(128346.L());
+				throw new System.NotSupportedException(A.UA.L(128346));
 			}
 			public override void Sort(System.Collections.IComparer comparer)
 			{
-				throw new System.NotSupportedException(128346.L());
+				throw new System.NotSupportedException(A.UA.L(128346));
 			}
 			public override void Sort(int index, int count, System.Collections.IComparer comparer)
 			{
-				throw new System.NotSupportedException(128346.L());
+				throw new System.NotSupportedException(A.UA.L(128346));
 			}
 			public override void TrimToSize()
 			{
-				throw new System.NotSupportedException(128346.L());
+				throw new System.NotSupportedException(A.UA.L(128346));
 			}
 		}
 	}

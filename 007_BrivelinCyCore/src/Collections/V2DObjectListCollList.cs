@@ -1,3 +1,4 @@
+using UA = A.UA;
 using System;
 using System.Collections;
 using System.Security.Permissions;
