@@ -65,7 +65,7 @@ namespace Brivelin.CyGUI
         /// <summary>
         /// Creates a new cy file dialog.
         /// </summary>
-        public CyFileDialog() : this(CyFileType.Unspecified, -1)
+        public CyFileDialog() : this(CyFileType.Any, -1)
         {}
         /// <summary>
         /// Creates a new cy file dialog with the specified file types that are available.
@@ -102,7 +102,7 @@ namespace Brivelin.CyGUI
             // initialize custom shown catalog list/tree
             catalogList.AutoUpdate = false;
             // AutoUpdate is turned off while the root is set and turned back on afterwards.
-            catalogList.SetRootFolder(ShellSpecialFolderType.DesktopDirectory);
+            catalogList.SetRootFolder(ShellSpecialFolderType.Desktop);
             catalogList.AutoUpdate = true;
         }
 
@@ -365,7 +365,7 @@ namespace Brivelin.CyGUI
             // by their shell type because they have no file system path.
             if(initialFolder == null)
             {
-                initialFolder = new FileSystemFolder(ShellSpecialFolderType.DesktopDirectory);
+                initialFolder = new FileSystemFolder(ShellSpecialFolderType.Desktop);
             }
             if(initialFolder.IsVirtual)
             {
@@ -378,7 +378,7 @@ namespace Brivelin.CyGUI
 
             // The default result is Cancel, so closing the dialog any way other than OK or a file
             // double-click reports Cancel.
-            dialogResultArgs = new Base.CyFinishDialogEventArgs(DialogResult.Cancel);
+            finishDialogEventArgs = new Base.CyFinishDialogEventArgs(DialogResult.Cancel);
 
             catalogList.EnableDoubleBuffering();
             // Selecting an item raises the selection-change handler, which refreshes the preview
@@ -393,7 +393,7 @@ namespace Brivelin.CyGUI
                 PreviewStateChanged();
             }
 
-            DialogResult res = base.ShowDialog(owner, null);
+            DialogResult res = base.ShowDialog(owner, (Base.CyDialogData)null);
 
             if(res == DialogResult.OK)
             {
@@ -431,7 +431,7 @@ namespace Brivelin.CyGUI
                 // The last used folder is stored per format ID when the type is Format and an ID
                 // was given (0 or more). Otherwise it is stored per file type, so the next dialog
                 // for the same type can start there.
-                if(initialFileType == CyFileType.Format && initialFileTypeID >= 0)
+                if(initialFileType == CyFileType.Custom && initialFileTypeID >= 0)
                 {
                     IOManager.IORegistry[initialFileTypeID].DefaultPaths.LastUsedPath = Path.GetDirectoryName(chosenFile);
                 }
@@ -642,8 +642,8 @@ namespace Brivelin.CyGUI
 
                 // The result arguments are set to OK here as well, so the caller sees OK after a
                 // double-click.
-                dialogResultArgs.Cancel = false;
-                dialogResultArgs.Result = DialogResult.OK;
+                finishDialogEventArgs.Cancel = false;
+                finishDialogEventArgs.Result = DialogResult.OK;
 
                 this.DialogResult = DialogResult.OK;
                 this.Close();
@@ -657,12 +657,12 @@ namespace Brivelin.CyGUI
         /// </summary>
         private void OnDesktopButtonClick(object sender, EventArgs e)
         {
-            catalogList.SetCurrentFolder(ShellSpecialFolderType.DesktopDirectory);
+            catalogList.SetCurrentFolder(ShellSpecialFolderType.Desktop);
         }
 
         private void OnMyDocsButtonClick(object sender, EventArgs e)
         {
-            catalogList.SetCurrentFolder(ShellSpecialFolderType.Personal);
+            catalogList.SetCurrentFolder(ShellSpecialFolderType.MyDocuments);
         }
 
         private void OnCatalogsButtonClick(object sender, EventArgs e)
@@ -673,7 +673,7 @@ namespace Brivelin.CyGUI
         private void OnReadonlyFolderButtonClick(object sender, EventArgs e)
         {
             IORegister register;
-            if(this.initialFileType == CyFileType.Format && this.initialFileTypeID >= 0)
+            if(this.initialFileType == CyFileType.Custom && this.initialFileTypeID >= 0)
             {
                 register = IOManager.IORegistry[initialFileTypeID];
             }
@@ -697,7 +697,7 @@ namespace Brivelin.CyGUI
         private void OnWritableFolderButtonClick(object sender, EventArgs e)
         {
             IORegister register;
-            if(this.initialFileType == CyFileType.Format && this.initialFileTypeID >= 0)
+            if(this.initialFileType == CyFileType.Custom && this.initialFileTypeID >= 0)
             {
                 register = IOManager.IORegistry[initialFileTypeID];
             }

@@ -22,7 +22,7 @@ namespace Brivelin.CyGUI
 		/// Standard constructor
 		/// </summary>
 		public CyOpenFileDialog()
-			:this(CyFileType.Generic, -1, null, null) { }
+			:this(CyFileType.Any, -1, null, null) { }
 
 		/// <summary>
 		/// Constructor that takes the filetype as parameter.
@@ -65,7 +65,7 @@ namespace Brivelin.CyGUI
 			Initialize();
 
 			// Turn of auto update since we will add filters fast
-			this.cboFileFilter.AutoUpdate = false;
+			this.ComboBoxFileType.BeginUpdate();
 
 			// The resource string is a format pattern whose placeholder receives the localized
 			// file type name.
@@ -82,7 +82,7 @@ namespace Brivelin.CyGUI
 			}
 
 			// Clear any existing items from the design editor
-			this.cboFileFilter.Items.Clear();
+			this.ComboBoxFileType.Items.Clear();
 
 			#region Stating filters
 			// Add filefilter entries for each filetype and their associated
@@ -95,7 +95,7 @@ namespace Brivelin.CyGUI
 				{
 					foreach (IFileTypeDescription fileDesc in ldr.SupportedFileTypes)
 					{
-						this.cboFileFilter.Items.Add(new FileFilterComboItem(fileDesc, ldr));
+						this.ComboBoxFileType.Items.Add(new FileFilterComboItem(fileDesc, ldr));
 					}
 				}
 			}
@@ -103,15 +103,15 @@ namespace Brivelin.CyGUI
 			{
 				foreach (IFileTypeDescription fileDesc in loader.SupportedFileTypes)
 				{
-					this.cboFileFilter.Items.Add(new FileFilterComboItem(fileDesc, loader));
+					this.ComboBoxFileType.Items.Add(new FileFilterComboItem(fileDesc, loader));
 				}
 			}
 
 			// Add all supported files last
-			this.cboFileFilter.Items.Add(new FileFilterComboItem());
+			this.ComboBoxFileType.Items.Add(new FileFilterComboItem());
 
 			// Select the first filter
-			this.cboFileFilter.SelectedIndex = 0;
+			this.ComboBoxFileType.SelectedIndex = 0;
 			#endregion
 
             #region Initialize the listview
@@ -149,11 +149,11 @@ namespace Brivelin.CyGUI
 			#endregion
 
 			// Update the filter combo box
-			cboFileFilter.AutoUpdate = true;
-			cboFileFilter.Update();
+			ComboBoxFileType.EndUpdate();
+			ComboBoxFileType.Update();
 
 			// The open dialog sets DirectUpdate to true and the save dialog sets it to false.
-			base.DirectUpdate = true;
+			// (this CyFileDialog has no DirectUpdate switch: its list always fills the file name box)
 			#endregion
 		}
 		#endregion

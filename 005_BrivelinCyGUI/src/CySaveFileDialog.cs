@@ -22,7 +22,7 @@ namespace Brivelin.CyGUI
         /// Standard constructor
         /// </summary>
         public CySaveFileDialog()
-            : this(CyFileType.Generic, -1, null, null, null) { }
+            : this(CyFileType.Any, -1, null, null, null) { }
 
         /// <summary>
         /// Constructor that takes the filetype as parameter.
@@ -84,7 +84,7 @@ namespace Brivelin.CyGUI
 			Initialize();
 
 			// Turn of auto update since we will add filters fast
-			this.cboFileFilter.AutoUpdate = false;
+			this.ComboBoxFileType.BeginUpdate();
 
 			// The resource string is a format pattern whose placeholder receives the localized
 			// file type name.
@@ -101,14 +101,14 @@ namespace Brivelin.CyGUI
 			}
 
 			// Clear any existing items from the design editor
-			this.cboFileFilter.Items.Clear();
+			this.ComboBoxFileType.Items.Clear();
 
 			#region Stating filters
 			// Add filefilter entries for each filetype and their associated
 			// writers
 			if (fileDesc != null && writer != null)
 			{
-				this.cboFileFilter.Items.Add(new FileFilterComboItem(fileDesc, writer));
+				this.ComboBoxFileType.Items.Add(new FileFilterComboItem(fileDesc, writer));
 			}
 			else
 			{
@@ -119,7 +119,7 @@ namespace Brivelin.CyGUI
 					{
 						foreach (IFileTypeDescription desc in wtr.SupportedFileTypes)
 						{
-							this.cboFileFilter.Items.Add(new FileFilterComboItem(desc, wtr));
+							this.ComboBoxFileType.Items.Add(new FileFilterComboItem(desc, wtr));
 						}
 					}
 				}
@@ -127,20 +127,20 @@ namespace Brivelin.CyGUI
 				{
 					foreach (IFileTypeDescription desc in writer.SupportedFileTypes)
 					{
-						this.cboFileFilter.Items.Add(new FileFilterComboItem(desc, writer));
+						this.ComboBoxFileType.Items.Add(new FileFilterComboItem(desc, writer));
 					}
 				}
 			}
 
 			// Unlike the open dialog, the catch-all entry is added only when nothing else was
 			// added, so the combo is never empty when index 0 is selected below.
-			if (this.cboFileFilter.Items.Count == 0)
+			if (this.ComboBoxFileType.Items.Count == 0)
 			{// No items have been created, so make a default one
-				this.cboFileFilter.Items.Add(new FileFilterComboItem());
+				this.ComboBoxFileType.Items.Add(new FileFilterComboItem());
 			}
 
 			// Select the first filter
-			this.cboFileFilter.SelectedIndex = 0;
+			this.ComboBoxFileType.SelectedIndex = 0;
 			#endregion
 
 			#region Initialize the listview
@@ -168,11 +168,11 @@ namespace Brivelin.CyGUI
 			#endregion
 
 			// Update the filter combo box
-			cboFileFilter.AutoUpdate = true;
-			cboFileFilter.Update();
+			ComboBoxFileType.EndUpdate();
+			ComboBoxFileType.Update();
 
 			// The open dialog sets DirectUpdate to true and the save dialog sets it to false.
-			base.DirectUpdate = false;
+			// (this CyFileDialog has no DirectUpdate switch: its list always fills the file name box)
 			#endregion
 		}
         #endregion

@@ -258,7 +258,7 @@ namespace Brivelin.CyGUI
 		private void
 		numEditX_ValueChanged( object sender, System.EventArgs e )
 		{
-			CyDialog.UpdateDialogDataResult	results
+			UpdateDialogDataResult	results
 				= UpdateDialogData( true );
 			if ( OnEditPointDialogEvent != null )
 			{

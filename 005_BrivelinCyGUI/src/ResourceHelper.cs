@@ -32,6 +32,11 @@ namespace Brivelin.CyGUI {
             catch (MissingManifestResourceException) { return name; }
         }
 
+        public static string GetString (int id) {
+            // Stand-in for the numbered string table, which is hidden: the id comes back as text.
+            return "#" + id.ToString ();
+        }
+
         public static System.Guid GetGuid (string guidName) {
             // The stored string must be in a format Guid accepts, or the constructor throws.
             return new System.Guid (guidResMan.GetString (guidName));

@@ -71,6 +71,7 @@ namespace Infragistics.Win.UltraWinEditors
         public ValueListItem Add(object dataValue, string displayText) { var i = new ValueListItem(dataValue, displayText); Add(i); return i; }
         public new void AddRange(IEnumerable<ValueListItem> items) { base.AddRange(items); owner.Rebuild(); }
         public new bool Remove(ValueListItem item) { bool r = base.Remove(item); owner.Rebuild(); return r; }
+        public void Remove(int index) { base.RemoveAt(index); owner.Rebuild(); }
     }
 
     /// <summary>A column of radio buttons, one per item; Value is the data value of the checked one.</summary>

@@ -65,7 +65,35 @@ namespace Infragistics.Win.UltraWinEditors
         public ScaleImage ScaleImage
         {
             get { return scale; }
-            set { scale = value; SizeMode = value == ScaleImage.Never ? PictureBoxSizeMode.CenterImage : PictureBoxSizeMode.Zoom; }
+            set { scale = value; ApplySizeMode(); }
+        }
+        private bool maintainAspectRatio = true;
+        /// <summary>Scaled images keep their proportions (zoom) or fill the box (stretch).</summary>
+        public bool MaintainAspectRatio
+        {
+            get { return maintainAspectRatio; }
+            set { maintainAspectRatio = value; ApplySizeMode(); }
+        }
+        private void ApplySizeMode()
+        {
+            SizeMode = scale == ScaleImage.Never ? PictureBoxSizeMode.CenterImage
+                : maintainAspectRatio ? PictureBoxSizeMode.Zoom : PictureBoxSizeMode.StretchImage;
+        }
+        private System.Drawing.Image defaultImage;
+        /// <summary>The image painted, fitted and centred, while Image is null.</summary>
+        public System.Drawing.Image DefaultImage
+        {
+            get { return defaultImage; }
+            set { defaultImage = value; Invalidate(); }
+        }
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            base.OnPaint(e);
+            if (base.Image != null || defaultImage == null || defaultImage.Width == 0 || defaultImage.Height == 0) return;
+            Rectangle c = ClientRectangle;
+            float f = System.Math.Min(1f, System.Math.Min((float)c.Width / defaultImage.Width, (float)c.Height / defaultImage.Height));
+            int w = (int)(defaultImage.Width * f), h = (int)(defaultImage.Height * f);
+            e.Graphics.DrawImage(defaultImage, c.X + (c.Width - w) / 2, c.Y + (c.Height - h) / 2, w, h);
         }
     }
 }

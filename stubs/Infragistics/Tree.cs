@@ -68,7 +68,7 @@ namespace Infragistics.Win.UltraWinTree
         public UltraTreeNode this[string key] { get { foreach (UltraTreeNode n in inner) if (n.Key == key) return n; return null; } }
         public UltraTreeNode Add(string key, string text) { var n = new UltraTreeNode(key, text); inner.Add(n); return n; }
         public UltraTreeNode Add(string text) { return Add(null, text); }
-        public void Add(UltraTreeNode node) { inner.Add(node); }
+        public int Add(UltraTreeNode node) { inner.Add(node); return inner.Count - 1; }
         public void AddRange(UltraTreeNode[] nodes) { inner.AddRange(nodes); }
         public void Insert(int index, UltraTreeNode node) { inner.Insert(index, node); }
         public void Remove(UltraTreeNode node) { inner.Remove(node); }

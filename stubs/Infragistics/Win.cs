@@ -21,6 +21,8 @@ namespace Infragistics.Win
         public Appearance() { }
         public Appearance(string key) { Key = key; }
         public string Key { get; set; }
+        /// <summary>Names the sub-objects (e.g. "Font") whose localized resources the designer applies; kept as given.</summary>
+        public string ForceApplyResources { get; set; }
         public Color BackColor { get; set; } = Color.Empty;
         public Color BackColor2 { get; set; } = Color.Empty;
         public Color ForeColor { get; set; } = Color.Empty;

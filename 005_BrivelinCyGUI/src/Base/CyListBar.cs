@@ -20,6 +20,7 @@ namespace Brivelin.CyGUI.Base
 			internal CyListBarItemCollection(CyListBar owner) { this.owner = owner; }
 			public CyListBarItem this[int index] { get { return (CyListBarItem)List[index]; } }
 			public int Add(CyListBarItem item) { return List.Add(item); }
+			public void AddRange(CyListBarItem[] items) { foreach (CyListBarItem item in items) List.Add(item); }
 			public void Insert(int index, CyListBarItem item) { List.Insert(index < 0 || index > Count ? Count : index, item); }
 			public void Remove(CyListBarItem item) { List.Remove(item); }
 			public bool Contains(CyListBarItem item) { return List.Contains(item); }
@@ -165,6 +166,7 @@ namespace Brivelin.CyGUI.Base
 			CyListBarItem item = GetItemAt(e.X, e.Y);
 			if (item == null || !IsSelectButton(e.Button)) return;
 			if (Toggle && selected.Contains(item)) { selected.Remove(item); Invalidate(); }
+			item.OnClick(EventArgs.Empty);
 			if (ItemClick != null) ItemClick(this, new CyListBarItemClickEventArgs(item, e.Button));
 		}
 
@@ -198,7 +200,7 @@ namespace Brivelin.CyGUI.Base
 				using (Brush b = new SolidBrush(back)) e.Graphics.FillRectangle(b, r);
 				if (borderStyle != ButtonBorderStyle.None)
 					ControlPaint.DrawBorder(e.Graphics, r, border, borderStyle);
-				Image image = isSelected && item.SelectedImage != null ? item.SelectedImage : item.Image;
+				Image image = isSelected && item.SelectedImage != null ? item.SelectedImage : isFocus && item.FocusImage != null ? item.FocusImage : item.Image;
 				int y = r.Top + Padding.Vertical;
 				if (image != null)
 				{

@@ -1,4 +1,6 @@
+using System;
 using System.Drawing;
+using System.Windows.Forms;
 
 namespace Brivelin.CyGUI.Base
 {
@@ -15,12 +17,35 @@ namespace Brivelin.CyGUI.Base
 			private Image selectedImage;
 			public Image NormalImage { get { return normalImage; } set { normalImage = value; Owner?.ListBar?.LayoutItems(); } }
 			public Image SelectedImage { get { return selectedImage; } set { selectedImage = value; Owner?.ListBar?.Invalidate(); } }
+			public Image FocusImage { get { return focusImage; } set { focusImage = value; Owner?.ListBar?.Invalidate(); } }
+			private Image focusImage;
+			/// <summary>Indexes into the bar's ImageList, used where no image of the state is set; -1 is none.</summary>
+			public int Normal { get; set; } = -1;
+			public int Focus { get; set; } = -1;
+			public int Selected { get; set; } = -1;
+
+			/// <summary>The image list of the bar that shows the item, or null.</summary>
+			public ImageList GetImageList()
+			{
+				return Owner == null || Owner.ListBar == null ? null : Owner.ListBar.ImageList;
+			}
+
+			internal Image Resolve(Image image, int index)
+			{
+				if (image != null) return image;
+				ImageList list = GetImageList();
+				return list != null && index >= 0 && index < list.Images.Count ? list.Images[index] : null;
+			}
 		}
 
 		private string text;
 		private Color backColor = Color.Empty;
 		private Color foreColor = Color.Empty;
 		private readonly ImageCollection images = new ImageCollection();
+
+		public CyListBarItem() : this(null, null)
+		{
+		}
 
 		public CyListBarItem(string text, Image image)
 		{
@@ -47,12 +72,12 @@ namespace Brivelin.CyGUI.Base
 
 		public Image Image
 		{
-			get { return images.NormalImage; }
+			get { return images.Resolve(images.NormalImage, images.Normal); }
 		}
 
 		public Image SelectedImage
 		{
-			get { return images.SelectedImage; }
+			get { return images.Resolve(images.SelectedImage, images.Selected); }
 		}
 
 		/// <summary>The item's own back color; Color.Empty paints with the bar's item colors.</summary>
@@ -67,6 +92,22 @@ namespace Brivelin.CyGUI.Base
 		{
 			get { return foreColor; }
 			set { foreColor = value; if (ListBar != null) ListBar.Invalidate(); }
+		}
+
+		/// <summary>The image shown while the mouse is over the item, or null.</summary>
+		public Image FocusImage
+		{
+			get { return images.Resolve(images.FocusImage, images.Focus); }
+		}
+
+		public string Name { get; set; }
+
+		/// <summary>Raised when the bar's select button is released over the item.</summary>
+		public event EventHandler Click;
+
+		internal void OnClick(EventArgs e)
+		{
+			if (Click != null) Click(this, e);
 		}
 
 		/// <summary>The bar that shows the item, or null.</summary>

@@ -337,7 +337,7 @@ namespace Brivelin.CyGUI.Drawing
 						Bitmap bitmap = this.Image as Bitmap;
 						if (bitmap != null)
 						{
-							this.CHatch.DrawCustomHatch(bitmap);
+							this.CHatch.DrawCustomHatch(bitmap, null);
 						}
 						
 						textureBrush = (this.Image == null ? null : new TextureBrush(this.Image, rect));
@@ -792,7 +792,7 @@ namespace Brivelin.CyGUI.Drawing
 					{
 						// Relative paths are resolved against the default image folders. The
 						// loaded image keeps its file open until it is disposed.
-						string absImagePath = IOManager.IORegistry[CyFileType.ftImage].DefaultPaths.GetAbsolutePath(imagePath);
+						string absImagePath = IOManager.IORegistry[CyFileType.Image].DefaultPaths.GetAbsolutePath(imagePath);
 						if (System.IO.File.Exists(absImagePath))
 						{
 							image = Image.FromFile(absImagePath);
@@ -1001,7 +1001,7 @@ namespace Brivelin.CyGUI.Drawing
 						{
 							if (this.imagePath.Length > 0)
 							{
-								string absimgPath = IOManager.IORegistry[CyFileType.ftImage].DefaultPaths.GetAbsolutePath(this.imagePath);
+								string absimgPath = IOManager.IORegistry[CyFileType.Image].DefaultPaths.GetAbsolutePath(this.imagePath);
 								if (absimgPath != null)
 								{		
 									this.image = new Bitmap(absimgPath);

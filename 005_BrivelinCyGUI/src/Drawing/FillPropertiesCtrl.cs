@@ -228,7 +228,7 @@ public class FillPropertiesCtrl : UserControl {
       // Stores the path relative to the default bitmap folders when GetRelativePath can produce
       // one; a null result falls back to the full chosen path. UpdateTextureImage resolves it back
       // with GetAbsolutePath.
-      string s = Brivelin.PrilaZo.IO.IOManager.IORegistry[Brivelin.PrilaZo.IO.CyFileType.Bitmap].DefaultPaths.GetRelativePath(openFileDialog.ChosenFile);
+      string s = Brivelin.PrilaZo.IO.IOManager.IORegistry[Brivelin.PrilaZo.IO.CyFileType.Image].DefaultPaths.GetRelativePath(openFileDialog.ChosenFile);
       this.imagePathLabel.Text = (s == null) ? openFileDialog.ChosenFile : s;
       // Setting the label text raises no change event, so the write-back is triggered by hand.
       this.Control_ValueChanged(this, (System.EventArgs)null);
@@ -348,7 +348,7 @@ public class FillPropertiesCtrl : UserControl {
         // The image is loaded only for the Texture style and only when nothing is cached. A
         // missing or empty path, or a file that does not exist, leaves the picture box empty
         // without an error.
-        string s = Brivelin.PrilaZo.IO.IOManager.IORegistry[Brivelin.PrilaZo.IO.CyFileType.Bitmap].DefaultPaths.GetAbsolutePath(fillProperties.ImagePath);
+        string s = Brivelin.PrilaZo.IO.IOManager.IORegistry[Brivelin.PrilaZo.IO.CyFileType.Image].DefaultPaths.GetAbsolutePath(fillProperties.ImagePath);
         if ((s != null) && (s.Length > 0)) {
           if (System.IO.File.Exists(s)) {
             fillProperties.Image = new Bitmap(s);

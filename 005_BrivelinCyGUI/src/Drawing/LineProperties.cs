@@ -743,7 +743,7 @@ namespace Brivelin.CyGUI.Drawing
 					if( this.fillProperties != null )
 					{
 						// A None fill or a null brush falls back to a solid pen in LineColor.
-						if( this.fillProperties.FillStyle != Drawing.FillStyle.None )
+						if( this.fillProperties.FillStyle != Drawing.FillStyle.Empty )
 						{
 							brush = this.fillProperties.CreateBrush();
 						}

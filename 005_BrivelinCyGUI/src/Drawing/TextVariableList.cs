@@ -770,7 +770,7 @@ namespace Brivelin.CyGUI.Drawing
 		/// </summary>
 		IEnumerator IEnumerable.GetEnumerator()
 		{
-			return GetEnumerator();
+			return (IEnumerator) GetEnumerator();
 		}
 
 		/// <summary>

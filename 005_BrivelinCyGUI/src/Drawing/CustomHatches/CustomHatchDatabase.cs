@@ -23,6 +23,16 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
             }
         }
 
+        internal CustomHatchCategory RootHatchCategory
+        {
+            get { return rootCategoryTreeNode.CHatchCategory; }
+        }
+
+        internal CHDirectory RootDirectory
+        {
+            get { return new CHDirectory(rootCategoryTreeNode); }
+        }
+
         #region Connection
 
         public void ReadDatabase()
@@ -42,7 +52,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
                 Brivelin.PrilaZo.Configuration.CyConfig cHatchCfgUser = null;
                 if (CustomHatchFile.all == cHatchFile || CustomHatchFile.standard == cHatchFile)
                 {
-                    cHatchCfgStd = new Brivelin.PrilaZo.Configuration.CyConfig("Brivelin.CyGUI.CustomHatchStd", false, Brivelin.PrilaZo.Configuration.CyConfigStorageType.XmlStreamResource);
+                    cHatchCfgStd = new Brivelin.PrilaZo.Configuration.CyConfig("Brivelin.CyGUI.CustomHatchStd", false, Brivelin.PrilaZo.Configuration.CyConfigStorageType.Resource);
                     if (null != cHatchCfgStd)
                     {
                         if (cHatchCfgStd.Categories.Count > 0)
@@ -216,7 +226,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
             Brivelin.PrilaZo.Configuration.CyConfig cHatchCfgUser = null;
             try
             {
-                cHatchCfgStd = new Brivelin.PrilaZo.Configuration.CyConfig("Brivelin.CyGUI.CustomHatchStd", false, Brivelin.PrilaZo.Configuration.CyConfigStorageType.XmlStreamResource);
+                cHatchCfgStd = new Brivelin.PrilaZo.Configuration.CyConfig("Brivelin.CyGUI.CustomHatchStd", false, Brivelin.PrilaZo.Configuration.CyConfigStorageType.Resource);
                 cHatchCfgUser = new Brivelin.PrilaZo.Configuration.CyConfig("Brivelin.CyGUI.CustomHatchUsr", true);
 
                 Brivelin.PrilaZo.Configuration.CyConfigCategoryCollection cConfigurationStd = null;

@@ -277,13 +277,13 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
 				CustomHatchDlg customHatchDlg = new CustomHatchDlg(new CustomHatch(customHatch));
 				if (customHatchDlg.ShowDialog(this) == DialogResult.OK)
 				{
-					customHatch.CopyValuesFrom(customHatchDlg.Hatch);
+					customHatch.CopyValuesFrom(customHatchDlg.CHatch);
 					ultraTreeNode.Text = customHatch.Name;
 					ultraTreeNode.Tag = customHatch;
-					CreatePreviewTreeBitmap(ultraTreeNode, customHatchDlg.Hatch);
+					CreatePreviewTreeBitmap(ultraTreeNode, customHatchDlg.CHatch);
 					if (customHatch2 != null)
 					{
-						customHatch2.CopyValuesFrom(customHatchDlg.Hatch);
+						customHatch2.CopyValuesFrom(customHatchDlg.CHatch);
 					}
 				}
 			}
@@ -558,7 +558,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
 				{
 					return;
 				}
-				string text = customHatchDlg.Hatch.Name;
+				string text = customHatchDlg.CHatch.Name;
 				string caption = ResourceHelper.GetString(9741);
 				string text2 = ResourceHelper.GetString(8822);
 				// A duplicate name reopens the same dialog with its values kept, so the user only
@@ -570,13 +570,13 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
 					{
 						return;
 					}
-					text = customHatchDlg.Hatch.Name;
+					text = customHatchDlg.CHatch.Name;
 				}
-				UltraTreeNode ultraTreeNode = new UltraTreeNode(customHatchDlg.Hatch.Name);
-				ultraTreeNode.Tag = customHatchDlg.Hatch;
-				CreatePreviewTreeBitmap(ultraTreeNode, customHatchDlg.Hatch);
+				UltraTreeNode ultraTreeNode = new UltraTreeNode(customHatchDlg.CHatch.Name);
+				ultraTreeNode.Tag = customHatchDlg.CHatch;
+				CreatePreviewTreeBitmap(ultraTreeNode, customHatchDlg.CHatch);
 				activeNode.Nodes.Add(ultraTreeNode);
-				cHDirectory.Hatches.CHatchList.Add(customHatchDlg.Hatch);
+				cHDirectory.Hatches.CHatchList.Add(customHatchDlg.CHatch);
 				hatchTree.ActiveNode = ultraTreeNode;
 			}
 			catch (Exception value)

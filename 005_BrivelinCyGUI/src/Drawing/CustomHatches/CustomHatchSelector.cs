@@ -205,7 +205,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
 			{
 				// On OK the values are copied into the instance already in the caller's list, so
 				// the list entry keeps its identity.
-				CHatch.CopyValuesFrom(hatchDlg.resultHatch);
+				CHatch.CopyValuesFrom(hatchDlg.CHatch);
 				textName.Text = CHatch.Name;
 				FireCustomHatchChanged(null);
 				SetPreviewImage();
@@ -382,10 +382,10 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
 
 				if (usedHistoryListBox != null)
 				{
-					ListItem hatchItem = usedHistoryListBox.SelectedItem as ListItem;
-					if ((hatchItem != null) && (hatchItem.HatchValue != null))
+					CustomHatchListItem hatchItem = usedHistoryListBox.SelectedItem as CustomHatchListItem;
+					if ((hatchItem != null) && (hatchItem.Hatch != null))
 					{
-						CustomHatch meHatch = new CustomHatch(hatchItem.HatchValue);
+						CustomHatch meHatch = new CustomHatch(hatchItem.Hatch);
 						/// Important to write new instance in the array rather then
 						/// the old instances. When writing to the old instances,
 						/// the original item gets changed if the user plays around with
@@ -568,7 +568,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
 					if (fHatch != null)
 					{
 						String strItem = iEnumeratedCounter.ToString() + " : " + fHatch.Name;
-						int ipos = m_historyListBox.Items.Add(new ListItem(fHatch, strItem));
+						int ipos = m_historyListBox.Items.Add(new CustomHatchListItem(fHatch, strItem));
 						iEnumeratedCounter++;
 					} // End of customHatchData null check //
 					else
