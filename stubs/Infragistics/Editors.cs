@@ -27,8 +27,10 @@ namespace Infragistics.Win
 namespace Infragistics.Win.UltraWinEditors
 {
     /// <summary>A check box.</summary>
-    public class UltraCheckEditor : CheckBox
+    public class UltraCheckEditor : CheckBox, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         public Appearance Appearance { get; set; } = new Appearance();
         public DefaultableBoolean UseOsThemes { get; set; }
     }
