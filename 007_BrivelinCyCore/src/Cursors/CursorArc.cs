@@ -61,9 +61,9 @@ namespace Brivelin.CyCore.Cursors
 						}
 						if (tool.Count == 2)
 						{
-							Vector2 vector = viewMap2D.L(tool.Points[0]);
-							Vector2 vector2 = viewMap2D.L(tool.Points[1]);
-							Vector2 vector3 = viewMap2D.L(point);
+							Vector2 vector = viewMap2D.WorldCtoViewManC(tool.Points[0]);
+							Vector2 vector2 = viewMap2D.WorldCtoViewManC(tool.Points[1]);
+							Vector2 vector3 = viewMap2D.WorldCtoViewManC(point);
 							// The side the pointer lies on decides the start and end order, so the
 							// arc always sweeps through the pointer.
 							bool flag = vector3.OnLeftSide(vector, vector2);
@@ -74,9 +74,9 @@ namespace Brivelin.CyCore.Cursors
 							{
 								double distanceTo2 = centerFromThreePoints.GetDistanceTo(vector);
 								double distanceTo3 = centerFromThreePoints.GetDistanceTo(vector2);
-								Vector3 point2 = viewMap2D.M(centerFromThreePoints);
-								Vector3 vector4 = viewMap2D.M(vector);
-								Vector3 vector5 = viewMap2D.M(vector2);
+								Vector3 point2 = viewMap2D.ViewManCtoWorldC(centerFromThreePoints);
+								Vector3 vector4 = viewMap2D.ViewManCtoWorldC(vector);
+								Vector3 vector5 = viewMap2D.ViewManCtoWorldC(vector2);
 								Poly3 poly = flag ? new Arc3(point2, distanceTo2, distanceTo3, vector5, vector4, matrix4_0.ZAxis).Discretize(false) : new Arc3(point2, distanceTo2, distanceTo3, vector4, vector5, matrix4_0.ZAxis).Discretize(false);
 								Lines3DAddPoly(poly);
 								base.Draw(graphics, viewMap, Vector3.zeroVector);

@@ -48,15 +48,15 @@ namespace Brivelin.CyCore.Cursors
 							// and the pointer.
 							if(circleTool.Count == 1)
 								goto case ToolCircle.CircleType.TwoPointsDiameter;
-							Vector2 p1 = map.L(circleTool.Points[0]);
-							Vector2 p2 = map.L(circleTool.Points[1]);
-							Vector2 p3 = map.L(point);
+							Vector2 p1 = map.WorldCtoViewManC(circleTool.Points[0]);
+							Vector2 p2 = map.WorldCtoViewManC(circleTool.Points[1]);
+							Vector2 p3 = map.WorldCtoViewManC(point);
 							Vector2 vecc = ToolCircle.GetCenterFromThreePoints(p1, p2, p3);
 							// The three points can give no center, for example when they lie on
 							// one line; then r stays 0 and center stays the zero vector.
 							if (vecc != null) {
 								r = vecc.GetDistanceTo(p3);
-								center = map.M(vecc);
+								center = map.ViewManCtoWorldC(vecc);
 							}
 							break;
 						case ToolCircle.CircleType.TwoPointsDiameter:

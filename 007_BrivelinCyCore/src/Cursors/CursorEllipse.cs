@@ -40,8 +40,8 @@ namespace Brivelin.CyCore.Cursors
 							// The semi-axes are the offsets of the pointer from the first point
 							// along the view's local x and y, so the ellipse stays aligned to the
 							// view.
-							Vector2 p0 = map.L(tl.Points[0]);
-							Vector2 vp = map.L(point);
+							Vector2 p0 = map.WorldCtoViewManC(tl.Points[0]);
+							Vector2 vp = map.WorldCtoViewManC(point);
 							a = Util.Abs(vp.x - p0.x);
 							b = Util.Abs(vp.y - p0.y);
 							Poly3 p = new Ellipse3(tl.Points[0], a, b, trans.ZAxis).Discretize();
@@ -65,8 +65,8 @@ namespace Brivelin.CyCore.Cursors
 								Lines3DAddLine(new Line3(tl.Points[0], point));
 							break;
 						case ToolEllipse.EllipseType.TwoPointsDiameter:
-							Vector2 p0d = map.L(tl.Points[0]);
-							Vector2 vpd = map.L(point);
+							Vector2 p0d = map.WorldCtoViewManC(tl.Points[0]);
+							Vector2 vpd = map.WorldCtoViewManC(point);
 							Vector2 mid = p0d.MidPoint(vpd);
 							// The first point and the pointer are opposite corners of the bounding
 							// box: corners (0,0) and (6,4) give a = 3 and b = 2.

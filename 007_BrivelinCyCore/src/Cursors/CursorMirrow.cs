@@ -86,8 +86,8 @@ namespace Brivelin.CyCore.Cursors
 										// with n points gives n edges, closing the outline.
 										int j = i+1;
 										if (j >= pol2.PointCount) j = 0;
-										Vector3 v1 = (viewMap as ViewMap2D).M( pol2.Points[i] );
-										Vector3 v2 = (viewMap as ViewMap2D).M( pol2.Points[  j] );
+										Vector3 v1 = (viewMap as ViewMap2D).ViewManCtoWorldC( pol2.Points[i] );
+										Vector3 v2 = (viewMap as ViewMap2D).ViewManCtoWorldC( pol2.Points[  j] );
 										int drawing = Lines3D.Add(new Line3(v1.x, v1.y, v1.z, v2.x, v2.y, v2.z));
 									} 
 								}

@@ -41,15 +41,15 @@ namespace Brivelin.CyCore.Cursors
 							Poly3 p = new Poly3();
 							// The corners are taken in the view's local 2D frame, so the box stays
 							// aligned to the view axes and not the world axes.
-							Vector2 v2 = map.L(rectangle.Points[0]);
-							Vector2 v2p = map.L(point);
+							Vector2 v2 = map.WorldCtoViewManC(rectangle.Points[0]);
+							Vector2 v2p = map.WorldCtoViewManC(point);
 							Vector2 v2x = new Vector2(v2p.x, v2.y);
 							Vector2 v2y = new Vector2(v2.x, v2p.y);
 							
-							Vector3 v1 = map.M(v2);
-							Vector3 v1x = map.M(v2x);
-							Vector3 v1p = map.M(v2p);
-							Vector3 v1y = map.M(v2y);
+							Vector3 v1 = map.ViewManCtoWorldC(v2);
+							Vector3 v1x = map.ViewManCtoWorldC(v2x);
+							Vector3 v1p = map.ViewManCtoWorldC(v2p);
+							Vector3 v1y = map.ViewManCtoWorldC(v2y);
 							int index1 = p.Points.Add(v1);
 							int index2 = p.Points.Add(v1x);
 							int index3 = p.Points.Add(v1p);

@@ -105,8 +105,8 @@ namespace Brivelin.CyCore.Cursors
                                                 int inext = i + 1;
                                                 if (inext >= poly.PointCount)
                                                     inext = 0;
-                                                Vector3 c0 = ((ViewMap2D)viewMap).M(poly.Points[i]);
-                                                Vector3 c1 = ((ViewMap2D)viewMap).M(poly.Points[inext]);
+                                                Vector3 c0 = ((ViewMap2D)viewMap).ViewManCtoWorldC(poly.Points[i]);
+                                                Vector3 c1 = ((ViewMap2D)viewMap).ViewManCtoWorldC(poly.Points[inext]);
                                                 int n1 = Lines3D.Add(new Line3(c0.x, c0.y, c0.z, c1.x, c1.y, c1.z));
                                             }
                                         }

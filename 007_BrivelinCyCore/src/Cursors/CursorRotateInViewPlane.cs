@@ -143,7 +143,7 @@ namespace Brivelin.CyCore.Cursors
                             Vector2 v11 = new Vector2(tool.StartPoint2D);
                             // The cursor is converted into view-manager coordinates so the radius
                             // is measured in the same space as the start point.
-                            Vector2 v21 = viewMap2D.L(point);
+                            Vector2 v21 = viewMap2D.WorldCtoViewManC(point);
                             Point rp = viewMap2D.ViewManCtoDC(tool.StartPoint2D);
                             xdraw.DrawLine(rp, lp);
 

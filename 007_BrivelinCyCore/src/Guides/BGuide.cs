@@ -561,8 +561,8 @@ namespace Brivelin.CyCore.Guides
 
             // This works in the local coordinates of the first view map, the same space as the
             // viewport bounds.
-            var localStarP = viewMan2D.L(m_startPoint);
-            var localEndP = viewMan2D.L(m_endPoint);
+            var localStarP = viewMan2D.WorldCtoViewManC(m_startPoint);
+            var localEndP = viewMan2D.WorldCtoViewManC(m_endPoint);
 
             var lDir = localEndP.SubtractNormalized(localStarP);
 

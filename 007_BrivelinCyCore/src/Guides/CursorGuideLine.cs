@@ -74,8 +74,8 @@ namespace Brivelin.CyCore.Guides {
                             // A free line needs a first point before its direction exists. Until
                             // then nothing is drawn.
                             if (tool.Count > 0) {
-                                var Q1 = map2D.L(tool.StartPoint);
-                                var Q2 = map2D.L(point);
+                                var Q1 = map2D.WorldCtoViewManC(tool.StartPoint);
+                                var Q2 = map2D.WorldCtoViewManC(point);
                                 tool.P2 = point;
 
                                 // If the cursor sits exactly on the start point, the direction has
@@ -83,8 +83,8 @@ namespace Brivelin.CyCore.Guides {
                                 Vector2 dir = Q2.SubtractNormalized(Q1);
                                 Vector2 Q11 = Q1.AddedToPoint(extent, dir.Inverted());
                                 Vector2 Q22 = Q2.AddedToPoint(extent, dir);
-                                Point p1 = map2D.WCtoDC(map2D.M(Q11));
-                                Point p2 = map2D.WCtoDC(map2D.M(Q22));
+                                Point p1 = map2D.WCtoDC(map2D.ViewManCtoWorldC(Q11));
+                                Point p2 = map2D.WCtoDC(map2D.ViewManCtoWorldC(Q22));
 
                                 using (var drawing = new CursorStandard.GdiXorDrawing(graphics, lineWidth, lineColor)) {
                                     drawing.DrawLine(p1, p2);
@@ -101,11 +101,11 @@ namespace Brivelin.CyCore.Guides {
                             // first click, the candidate line through the cursor takes over in the
                             // normal cursor style.
                             if (tool.Count == 0) {
-                                var Q = map2D.L(tool.CurrentPoint);
+                                var Q = map2D.WorldCtoViewManC(tool.CurrentPoint);
                                 var Q1 = Q.AddedToPoint(extent, tool.SnapDirection.Inverted());
                                 var Q2 = Q.AddedToPoint(extent, tool.SnapDirection);
-                                tool.P1 = map2D.M(Q1);
-                                tool.P2 = map2D.M(Q2);
+                                tool.P1 = map2D.ViewManCtoWorldC(Q1);
+                                tool.P2 = map2D.ViewManCtoWorldC(Q2);
                                 var p1 = map2D.WCtoDC(tool.P1);
                                 var p2 = map2D.WCtoDC(tool.P2);
                                 using (var drawing = new CursorStandard.GdiXorDrawing(graphics, 1, CursorStandard.GdiXorDrawing.RGB(255, 0, 0))) {
@@ -113,11 +113,11 @@ namespace Brivelin.CyCore.Guides {
                                 }
                             }
                             if (tool.Count > 0) {
-                                var Q = map2D.L(point);
+                                var Q = map2D.WorldCtoViewManC(point);
                                 var Q1 = Q.AddedToPoint(extent, tool.SnapDirection.Inverted());
                                 var Q2 = Q.AddedToPoint(extent, tool.SnapDirection);
-                                tool.P1 = map2D.M(Q1);
-                                tool.P2 = map2D.M(Q2);
+                                tool.P1 = map2D.ViewManCtoWorldC(Q1);
+                                tool.P2 = map2D.ViewManCtoWorldC(Q2);
                                 var p1 = map2D.WCtoDC(tool.P1);
                                 var p2 = map2D.WCtoDC(tool.P2);
                                 using (var drawing = new CursorStandard.GdiXorDrawing(graphics, lineWidth, lineColor)) {
@@ -131,8 +131,8 @@ namespace Brivelin.CyCore.Guides {
                     // stay visible.
                     case GuideLineType.Central: {
                             if (tool.Count > 0) {
-                                var v1 = map2D.L(tool.StartPoint);
-                                var v2 = map2D.L(point);
+                                var v1 = map2D.WorldCtoViewManC(tool.StartPoint);
+                                var v2 = map2D.WorldCtoViewManC(point);
                                 var p1 = map2D.ViewManCtoDC(v1);
                                 var p2 = map2D.ViewManCtoDC(v2);
 
@@ -148,8 +148,8 @@ namespace Brivelin.CyCore.Guides {
                                 // points.
                                 Vector2 Q1 = m.AddedToPoint(extent, d.Perpendiculared());
                                 Vector2 Q2 = m.AddedToPoint(extent, d.PerpendicularedRight());
-                                tool.P1 = map2D.M(Q1);
-                                tool.P2 = map2D.M(Q2);
+                                tool.P1 = map2D.ViewManCtoWorldC(Q1);
+                                tool.P2 = map2D.ViewManCtoWorldC(Q2);
                                 p1 = map2D.WCtoDC(tool.P1);
                                 p2 = map2D.WCtoDC(tool.P2);
 
@@ -180,8 +180,8 @@ namespace Brivelin.CyCore.Guides {
                     switch (type) {
                         case GuideLineType.Vertical: {
                                 if (tool.Count > 0) {
-                                    var v1 = map2D.L(tool.StartPoint);
-                                    var v2 = map2D.L(point);
+                                    var v1 = map2D.WorldCtoViewManC(tool.StartPoint);
+                                    var v2 = map2D.WorldCtoViewManC(point);
                                     var d = new Vector2(0, 1);
                                     // The sign of the direction follows the cursor, so the segment
                                     // grows toward it. For example, a start y of 5 and a cursor y
@@ -189,8 +189,8 @@ namespace Brivelin.CyCore.Guides {
                                     if (v2.y < v1.y) { d.y = -1; }
                                     double u = Util.Abs(v1.y - v2.y);
                                     Vector2 vv = v1.AddedToPoint(u, d);
-                                    tool.P1 = map2D.M(v1);
-                                    tool.P2 = map2D.M(vv);
+                                    tool.P1 = map2D.ViewManCtoWorldC(v1);
+                                    tool.P2 = map2D.ViewManCtoWorldC(vv);
                                     Point od1 = map2D.WCtoDC(tool.P1);
                                     Point od2 = map2D.WCtoDC(tool.P2);
                                     drawing.DrawLine(od1, od2);
@@ -199,14 +199,14 @@ namespace Brivelin.CyCore.Guides {
                             }
                         case GuideLineType.Horizontal: {
                                 if (tool.Count > 0) {
-                                    var v1 = map2D.L(tool.StartPoint);
-                                    var v2 = map2D.L(point);
+                                    var v1 = map2D.WorldCtoViewManC(tool.StartPoint);
+                                    var v2 = map2D.WorldCtoViewManC(point);
                                     var d = new Vector2(1, 0);
                                     if (v2.x < v1.x) { d.x = -1; }
                                     double u = Util.Abs(v1.x - v2.x);
                                     Vector2 vv = v1.AddedToPoint(u, d);
-                                    tool.P1 = map2D.M(v1);
-                                    tool.P2 = map2D.M(vv);
+                                    tool.P1 = map2D.ViewManCtoWorldC(v1);
+                                    tool.P2 = map2D.ViewManCtoWorldC(vv);
                                     Point od1 = map2D.WCtoDC(tool.P1);
                                     Point od2 = map2D.WCtoDC(tool.P2);
                                     drawing.DrawLine(od1, od2);
@@ -217,20 +217,20 @@ namespace Brivelin.CyCore.Guides {
                         case GuideLineType.Perpendicular:
                         case GuideLineType.Angular: {
                                 if (tool.Count == 1) {
-                                    var v1 = map2D.L(tool.StartPoint);
+                                    var v1 = map2D.WorldCtoViewManC(tool.StartPoint);
                                     // Each line is defined by two points 10 units apart. The
                                     // length only needs to be nonzero. The intersection projects
                                     // the cursor onto the line through the start point along the
                                     // snap direction.
                                     Vector2 v1c = v1.AddedToPoint(10, tool.SnapDirection);
-                                    var v2 = map2D.L(point);
+                                    var v2 = map2D.WorldCtoViewManC(point);
                                     Vector2 v2c = v2.AddedToPoint(10, tool.SnapDirection.Perpendiculared());
                                     Intersection2.LineIntersectionResult lir = Intersection2.IntersectionTwoLines(v1, v1c, v2, v2c);
                                     // Parallel lines give no hit. In that case nothing is drawn,
                                     // and P1 and P2 keep their previous values.
                                     if (lir.Hit) {
-                                        tool.P1 = map2D.M(v1);
-                                        tool.P2 = map2D.M(lir.IntersectionPoint);
+                                        tool.P1 = map2D.ViewManCtoWorldC(v1);
+                                        tool.P2 = map2D.ViewManCtoWorldC(lir.IntersectionPoint);
                                         Point od1 = map2D.WCtoDC(tool.P1);
                                         Point od2 = map2D.WCtoDC(tool.P2);
                                         drawing.DrawLine(od1, od2);
@@ -243,14 +243,14 @@ namespace Brivelin.CyCore.Guides {
                                 // Parallel guides need a reference pick and an offset pick before
                                 // the segment stage, so the count here is 2 rather than 1.
                                 if (tool.Count == 2) {
-                                    var v1 = map2D.L(tool.StartPoint);
+                                    var v1 = map2D.WorldCtoViewManC(tool.StartPoint);
                                     Vector2 v1c = v1.AddedToPoint(10, tool.SnapDirection);
-                                    var v2 = map2D.L(point);
+                                    var v2 = map2D.WorldCtoViewManC(point);
                                     Vector2 v2c = v2.AddedToPoint(10, tool.SnapDirection.Perpendiculared());
                                     Intersection2.LineIntersectionResult lir = Intersection2.IntersectionTwoLines(v1, v1c, v2, v2c);
                                     if (lir.Hit) {
-                                        tool.P1 = map2D.M(v1);
-                                        tool.P2 = map2D.M(lir.IntersectionPoint);
+                                        tool.P1 = map2D.ViewManCtoWorldC(v1);
+                                        tool.P2 = map2D.ViewManCtoWorldC(lir.IntersectionPoint);
                                         Point od1 = map2D.WCtoDC(tool.P1);
                                         Point od2 = map2D.WCtoDC(tool.P2);
                                         drawing.DrawLine(od1, od2);
@@ -260,21 +260,21 @@ namespace Brivelin.CyCore.Guides {
                             }
                         case GuideLineType.Central: {
                                 if (tool.Count == 2) {
-                                    var v1 = map2D.L(tool.StartPoint);
+                                    var v1 = map2D.WorldCtoViewManC(tool.StartPoint);
                                     // This reads P1 as left by the previous preview pass, so the
                                     // segment depends on the earlier DrawInfinite call having
                                     // stored the bisector end point. P1 is then rewritten to the
                                     // same point.
-                                    var v01 = map2D.L(tool.P1);
+                                    var v01 = map2D.WorldCtoViewManC(tool.P1);
                                     var d = v01.SubtractNormalized(v1);
-                                    var v11_ = map2D.L(tool.P1);
+                                    var v11_ = map2D.WorldCtoViewManC(tool.P1);
                                     Vector2 v11p = v11_.AddedToPoint(10, d.Perpendiculared());
-                                    var v2_ = map2D.L(point);
+                                    var v2_ = map2D.WorldCtoViewManC(point);
                                     Vector2 v2p = v2_.AddedToPoint(10, d);
                                     Intersection2.LineIntersectionResult lir = Intersection2.IntersectionTwoLines(v11_, v11p, v2_, v2p);
                                     if (lir.Hit) {
-                                        tool.P1 = map2D.M(v11_);
-                                        tool.P2 = map2D.M(lir.IntersectionPoint);
+                                        tool.P1 = map2D.ViewManCtoWorldC(v11_);
+                                        tool.P2 = map2D.ViewManCtoWorldC(lir.IntersectionPoint);
                                         Point od1 = map2D.WCtoDC(tool.P1);
                                         Point od2 = map2D.WCtoDC(tool.P2);
                                         drawing.DrawLine(od1, od2);

@@ -192,7 +192,7 @@ namespace Brivelin.CyCore.Guides
                 // offset line.
                 if (this.count <= 1)
                 {
-                    firstPoint = vm2d.L(point);
+                    firstPoint = vm2d.WorldCtoViewManC(point);
                 }
             }
 
@@ -228,7 +228,7 @@ namespace Brivelin.CyCore.Guides
             // starts over.
             if (lineType == GuideLineType.ParallelDistance && count == 2)
             {
-                Vector2 secondPoint = vm2d.L(point);
+                Vector2 secondPoint = vm2d.WorldCtoViewManC(point);
                 if (!SolveParallelDistanceLine(secondPoint))
                 {
                     count = 0;
@@ -554,8 +554,8 @@ namespace Brivelin.CyCore.Guides
                         Vector3 bottomRight = CurrentViewMap.DCtoWC(new System.Drawing.Point(rect.Right, rect.Bottom));
                         Vector2 topLeft2D = new Vector2(topLeft.x, topLeft.y);
                         double distance = new Vector2(bottomRight.x, bottomRight.y).GetDistanceTo(topLeft2D);
-                        this.P1 = vm2d.M(target.AddedToPoint(distance, snapDirection.Inverted()));
-                        this.P2 = vm2d.M(target.AddedToPoint(distance, snapDirection));
+                        this.P1 = vm2d.ViewManCtoWorldC(target.AddedToPoint(distance, snapDirection.Inverted()));
+                        this.P2 = vm2d.ViewManCtoWorldC(target.AddedToPoint(distance, snapDirection));
                         return true;
                     }
                 }

@@ -39,8 +39,8 @@ namespace Brivelin.CyCore.Measurement
 
                 Vector2 vm = hc.SubtractNormalized(vectorPoint);
 
-                Vector3 v1 = viewMap2D.M(vectorPoint.AddedToPoint(0.075, vm));
-                Vector3 v2 = viewMap2D.M(vectorPoint.AddedToPoint(0.075, vm.Inverted()));
+                Vector3 v1 = viewMap2D.ViewManCtoWorldC(vectorPoint.AddedToPoint(0.075, vm));
+                Vector3 v2 = viewMap2D.ViewManCtoWorldC(vectorPoint.AddedToPoint(0.075, vm.Inverted()));
                 Point p1 = viewMap2D.WCtoDC(v1);
                 Point p2 = viewMap2D.WCtoDC(v2);
                 gdi.DrawLine(p1, p2);
@@ -48,8 +48,8 @@ namespace Brivelin.CyCore.Measurement
                 Vector2 hcb = vectorPoint2.AddedToPoint(0.25, margin2).AddedToPoint(0.25, margin2.Perpendiculared());
                 Vector2 vmn = hcb.SubtractNormalized(vectorPoint2);
 
-                v1 = viewMap2D.M(vectorPoint2.AddedToPoint(0.075, vmn));
-                v2 = viewMap2D.M(vectorPoint2.AddedToPoint(0.075, vmn.Inverted()));
+                v1 = viewMap2D.ViewManCtoWorldC(vectorPoint2.AddedToPoint(0.075, vmn));
+                v2 = viewMap2D.ViewManCtoWorldC(vectorPoint2.AddedToPoint(0.075, vmn.Inverted()));
                 p1 = viewMap2D.WCtoDC(v1);
                 p2 = viewMap2D.WCtoDC(v2);
                 gdi.DrawLine(p1, p2);
@@ -64,26 +64,26 @@ namespace Brivelin.CyCore.Measurement
             ViewMap2D viewMap2D = viewMap as ViewMap2D;
             if (viewMap2D == null) return;
 
-            Vector2 v21 = viewMap2D.L(v1);
-            Vector2 v22 = viewMap2D.L(v2);
+            Vector2 v21 = viewMap2D.WorldCtoViewManC(v1);
+            Vector2 v22 = viewMap2D.WorldCtoViewManC(v2);
             // The direction is normalized, so every offset below is in the model units of the 2D
             // view and does not depend on the distance measured. If the two points coincide, this
             // direction is undefined.
             Vector2 v3 = v22.SubtractNormalized(v21);
-            Vector3 vm1 = viewMap2D.M(v21.AddedToPoint(0.15, v3.Inverted()));
-            Vector3 vm2 = viewMap2D.M(v22.AddedToPoint(0.15, v3));
+            Vector3 vm1 = viewMap2D.ViewManCtoWorldC(v21.AddedToPoint(0.15, v3.Inverted()));
+            Vector3 vm2 = viewMap2D.ViewManCtoWorldC(v22.AddedToPoint(0.15, v3));
             Point p1 = viewMap2D.WCtoDC(vm1);
             Point p2 = viewMap2D.WCtoDC(vm2);
             gdi.DrawLine(p1, p2);
 
-            vm1 = viewMap2D.M(v21.AddedToPoint(0.25, v3.PerpendicularedRight()));
-            vm2 = viewMap2D.M(v21.AddedToPoint(0.25, v3.Perpendiculared()));
+            vm1 = viewMap2D.ViewManCtoWorldC(v21.AddedToPoint(0.25, v3.PerpendicularedRight()));
+            vm2 = viewMap2D.ViewManCtoWorldC(v21.AddedToPoint(0.25, v3.Perpendiculared()));
             p1 = viewMap2D.WCtoDC(vm1);
             p2 = viewMap2D.WCtoDC(vm2);
             gdi.DrawLine(p1, p2);
 
-            vm1 = viewMap2D.M(v22.AddedToPoint(0.25, v3.PerpendicularedRight()));
-            vm2 = viewMap2D.M(v22.AddedToPoint(0.25, v3.Perpendiculared()));
+            vm1 = viewMap2D.ViewManCtoWorldC(v22.AddedToPoint(0.25, v3.PerpendicularedRight()));
+            vm2 = viewMap2D.ViewManCtoWorldC(v22.AddedToPoint(0.25, v3.Perpendiculared()));
             p1 = viewMap2D.WCtoDC(vm1);
             p2 = viewMap2D.WCtoDC(vm2);
             gdi.DrawLine(p1, p2);
@@ -102,14 +102,14 @@ namespace Brivelin.CyCore.Measurement
             ViewMan2D viewMan = viewMap2D.ViewMan2D;
            
             // Trace line on the same side than vertical line
-            Vector2 v21 = viewMap2D.L(v1);
-            Vector2 v22 = viewMap2D.L(v2);
+            Vector2 v21 = viewMap2D.WorldCtoViewManC(v1);
+            Vector2 v22 = viewMap2D.WorldCtoViewManC(v2);
             // The end point takes the y of v1, so the base line stays horizontal whatever the
             // height of v2.
             v22.y = v21.y;
             Vector2 vector1 = v22.SubtractNormalized(v21);
             // Is Trace on the left side of the vertical left
-            Vector2 v23 = viewMap2D.L(trace);
+            Vector2 v23 = viewMap2D.WorldCtoViewManC(trace);
             
             Line2 straightLine = new Line2(v21, v22);
             if (v23.OnLeftSide(v21, v22))
@@ -177,9 +177,9 @@ namespace Brivelin.CyCore.Measurement
                             // side.
                             if (mt.Count == 2)
                             {
-                                Vector2 v0 = viewMap2D.L(mt.Points[0]);
-                                Vector2 v1 = viewMap2D.L(mt.Points[1]);
-                                Vector2 v2 = viewMap2D.L(point);
+                                Vector2 v0 = viewMap2D.WorldCtoViewManC(mt.Points[0]);
+                                Vector2 v1 = viewMap2D.WorldCtoViewManC(mt.Points[1]);
+                                Vector2 v2 = viewMap2D.WorldCtoViewManC(point);
 
                                 Vector2 vector1 = v1.SubtractNormalized(v0);
                                 Vector2 ve2 = v2.AddedToPoint(1.0, vector1);
@@ -211,13 +211,13 @@ namespace Brivelin.CyCore.Measurement
                                     // overwritten when present and appended otherwise, so the list
                                     // never grows past two here.
                                     if (mt.MeasurePoints.Count>0)
-                                        mt.MeasurePoints[0] = viewMap2D.M(v2);
+                                        mt.MeasurePoints[0] = viewMap2D.ViewManCtoWorldC(v2);
                                     else
-                                        mt.MeasurePoints.Add(viewMap2D.M(v2));
+                                        mt.MeasurePoints.Add(viewMap2D.ViewManCtoWorldC(v2));
                                     if (mt.MeasurePoints.Count > 1)
-                                        mt.MeasurePoints[1] = viewMap2D.M(ve2);
+                                        mt.MeasurePoints[1] = viewMap2D.ViewManCtoWorldC(ve2);
                                     else
-                                        mt.MeasurePoints.Add(viewMap2D.M(ve2));
+                                        mt.MeasurePoints.Add(viewMap2D.ViewManCtoWorldC(ve2));
                                     DrawHorzTrace(gdi, viewMap, mt.MeasurePoints[0], mt.MeasurePoints[1], mt.Props.MarginStyle);
                                 }
                             }
@@ -229,9 +229,9 @@ namespace Brivelin.CyCore.Measurement
                             // last points, and the chain is redrawn.
                             if (mt.LineMoving)
                             {
-                                Vector2 v0 = viewMap2D.L(mt.Points[0]);
-                                Vector2 ve = viewMap2D.L(mt.Points[mt.Points.Count - 1]);
-                                Vector2 v2 = viewMap2D.L(point);
+                                Vector2 v0 = viewMap2D.WorldCtoViewManC(mt.Points[0]);
+                                Vector2 ve = viewMap2D.WorldCtoViewManC(mt.Points[mt.Points.Count - 1]);
+                                Vector2 v2 = viewMap2D.WorldCtoViewManC(point);
 
                                 Vector2 vector1 = ve.SubtractNormalized(v0);
                                 Vector2 v3 = v2.AddedToPoint(1.0, vector1);
@@ -254,11 +254,11 @@ namespace Brivelin.CyCore.Measurement
                                     double dx = ve.Subtracted(r1.IntersectionPoint).Length;
                                     for (int i = 0; i < mt.Points.Count; i++)
                                     {
-                                        Vector2 v5 = viewMap2D.L(mt.Points[i]).AddedToPoint(dx, vector2);
+                                        Vector2 v5 = viewMap2D.WorldCtoViewManC(mt.Points[i]).AddedToPoint(dx, vector2);
                                         // This assumes MeasurePoints already holds at least as
                                         // many entries as Points. Here it is assigned by index and
                                         // never added to.
-                                        mt.MeasurePoints[i] = viewMap2D.M(v5);
+                                        mt.MeasurePoints[i] = viewMap2D.ViewManCtoWorldC(v5);
                                     }
                                     for (int i = 0; i < mt.MeasurePoints.Count - 1; i++)
                                     {
@@ -291,9 +291,9 @@ namespace Brivelin.CyCore.Measurement
                                     DrawHorzTrace(gdi, viewMap, mt.MeasurePoints[i], mt.MeasurePoints[i + 1], mt.Props.MarginStyle);
                                 }
 
-                                Vector2 v0 = viewMap2D.L(mt.MeasurePoints[0]);
-                                Vector2 v1 = viewMap2D.L(mt.MeasurePoints[1]);
-                                Vector2 v2 = viewMap2D.L(point);
+                                Vector2 v0 = viewMap2D.WorldCtoViewManC(mt.MeasurePoints[0]);
+                                Vector2 v1 = viewMap2D.WorldCtoViewManC(mt.MeasurePoints[1]);
+                                Vector2 v2 = viewMap2D.WorldCtoViewManC(point);
 
                                 Vector2 vector1 = v1.SubtractNormalized(v0);
 
@@ -312,7 +312,7 @@ namespace Brivelin.CyCore.Measurement
 
                                 if (r1.Hit)
                                 {
-                                    mt.P2 = viewMap2D.M(r1.IntersectionPoint);
+                                    mt.P2 = viewMap2D.ViewManCtoWorldC(r1.IntersectionPoint);
                                     DrawHorzTrace(gdi, viewMap, mt.MeasurePoints[mt.MeasurePoints.Count - 1], mt.P2, mt.Props.MarginStyle);
                                 }
                               

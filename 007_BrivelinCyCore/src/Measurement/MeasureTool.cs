@@ -138,10 +138,10 @@ namespace Brivelin.CyCore.Measurement
 					// The third click places the dimension line. The tool then resets so the next
 					// dimension can start.
 					if(Count == 3) {
-						Vector2 start = viewMap.L(Points[0]);
+						Vector2 start = viewMap.WorldCtoViewManC(Points[0]);
 						// The text angle follows the first two points as seen in the view, so the
 						// label lines up with the dimension on screen.
-						Vector2 dir = viewMap.L(Points[1]).SubtractNormalized(start);
+						Vector2 dir = viewMap.WorldCtoViewManC(Points[1]).SubtractNormalized(start);
 						props.TextProps.Angle = dir.Angle;
 						InsertMeasure();
 						Points.Clear();
@@ -161,8 +161,8 @@ namespace Brivelin.CyCore.Measurement
 					} else if(Count == 4) {
 						RemovePreview();
 						SelectTextPosition(Points[0] - measurePoints[0]);
-						Vector2 start = viewMap.L(Points[0]);
-						Vector2 dir = viewMap.L(Points[1]).SubtractNormalized(start);
+						Vector2 start = viewMap.WorldCtoViewManC(Points[0]);
+						Vector2 dir = viewMap.WorldCtoViewManC(Points[1]).SubtractNormalized(start);
 						props.TextProps.Angle = dir.Angle;
 						InsertMeasure();
 						Points.Clear();
@@ -174,8 +174,8 @@ namespace Brivelin.CyCore.Measurement
 					// This branch runs when the last step is reached or when Enter has switched to
 					// line-moving mode; the click sets where the dimension line goes.
 					if(step == nSteps - 1 || lineMoving) {
-						Vector2 start = viewMap.L(measurePoints[0]);
-						Vector2 dir = viewMap.L(measurePoints[measurePoints.Count - 1]).SubtractNormalized(start);
+						Vector2 start = viewMap.WorldCtoViewManC(measurePoints[0]);
+						Vector2 dir = viewMap.WorldCtoViewManC(measurePoints[measurePoints.Count - 1]).SubtractNormalized(start);
 						props.TextProps.Angle = dir.Angle;
 						if(!lineMoving) {
 							Points.Clear();
@@ -249,8 +249,8 @@ namespace Brivelin.CyCore.Measurement
 				}
 				case MeasureType.CumulativeNPoints: {
 					if(step == nSteps - 1 || lineMoving) {
-						Vector2 start = viewMap.L(measurePoints[0]);
-						Vector2 dir = viewMap.L(measurePoints[measurePoints.Count - 1]).SubtractNormalized(start);
+						Vector2 start = viewMap.WorldCtoViewManC(measurePoints[0]);
+						Vector2 dir = viewMap.WorldCtoViewManC(measurePoints[measurePoints.Count - 1]).SubtractNormalized(start);
 						props.TextProps.Angle = dir.Angle;
 						if(!lineMoving) {
 							Points.Clear();
@@ -336,9 +336,9 @@ namespace Brivelin.CyCore.Measurement
 					}
 					if(viewMan is ViewManSection) {
 						if(Count >= 2) {
-							Vector2 first = viewMap.L(Points[0]);
-							Vector2 second = viewMap.L(Points[1]);
-							Vector2 picked = viewMap.L(point);
+							Vector2 first = viewMap.WorldCtoViewManC(Points[0]);
+							Vector2 second = viewMap.WorldCtoViewManC(Points[1]);
+							Vector2 picked = viewMap.WorldCtoViewManC(point);
 							bool up = true;
 							// Section height marks point down when the second point is to the
 							// right and the pick is below, or when the second point is to the left
@@ -483,9 +483,9 @@ namespace Brivelin.CyCore.Measurement
 				// onLeft tells on which side of the first two points the line lies, in view
 				// coordinates.
 				offset = measurePoints[0].GetDistanceTo(Points[0]);
-				Vector2 linePoint = viewMap.L(measurePoints[0]);
-				Vector2 start = viewMap.L(Points[0]);
-				Vector2 end = viewMap.L(Points[1]);
+				Vector2 linePoint = viewMap.WorldCtoViewManC(measurePoints[0]);
+				Vector2 start = viewMap.WorldCtoViewManC(Points[0]);
+				Vector2 end = viewMap.WorldCtoViewManC(Points[1]);
 				onLeft = linePoint.OnLeftSide(start, end);
 			}
 			// The undo entry is closed on both paths, so a failed construction leaves no open
@@ -566,9 +566,9 @@ namespace Brivelin.CyCore.Measurement
 			bool onLeft = false;
 			if(measurePoints.Count > 0) {
 				offset = measurePoints[0].GetDistanceTo(Points[0]);
-				Vector2 linePoint = viewMap.L(measurePoints[0]);
-				Vector2 first = viewMap.L(Points[0]);
-				Vector2 second = viewMap.L(Points[1]);
+				Vector2 linePoint = viewMap.WorldCtoViewManC(measurePoints[0]);
+				Vector2 first = viewMap.WorldCtoViewManC(Points[0]);
+				Vector2 second = viewMap.WorldCtoViewManC(Points[1]);
 				onLeft = linePoint.OnLeftSide(first, second);
 			}
 			// The auto mode previews only between the first two points; the N-point modes preview

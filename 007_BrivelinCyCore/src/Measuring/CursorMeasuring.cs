@@ -80,14 +80,14 @@ namespace Brivelin.CyCore.Measuring
 						if (measuringTool.SnapLine != null)
 						{
 							//a line segment has been selected
-							Vector2 sp = viewMap2D.L(measuringTool.SnapLine.p1);
-							Vector2 ep = viewMap2D.L(measuringTool.SnapLine.p2);
-							Vector2 mp = viewMap2D.L(point);
+							Vector2 sp = viewMap2D.WorldCtoViewManC(measuringTool.SnapLine.p1);
+							Vector2 ep = viewMap2D.WorldCtoViewManC(measuringTool.SnapLine.p2);
+							Vector2 mp = viewMap2D.WorldCtoViewManC(point);
 
 							// Second point is (mousePos +
 							// vertical-direction-screen_pixels), but measured
 							// in part coordinates
-							Vector2 v2 = viewMap2D.L(point + measuringTool.Direction);
+							Vector2 v2 = viewMap2D.WorldCtoViewManC(point + measuringTool.Direction);
 
 							Intersection2.LineIntersectionResult intRes =
 								Intersection2.IntersectionTwoLines(sp, ep, mp, v2);
@@ -98,7 +98,7 @@ namespace Brivelin.CyCore.Measuring
 							{
 								// The start point is overwritten on every redraw, so it always
 								// follows the current cursor position.
-								measuringTool.StartPoint = viewMap2D.M(intRes.IntersectionPoint);
+								measuringTool.StartPoint = viewMap2D.ViewManCtoWorldC(intRes.IntersectionPoint);
 								draw(graphics, viewMap2D, measuringTool.StartPoint,
 									point);
 							}
@@ -154,8 +154,8 @@ namespace Brivelin.CyCore.Measuring
 				gr.DrawLine(Pens.Black, p1, p2);
 
 				//First Arrow
-				Vector2 spVM = vm.L(point);
-				Vector2 epVM = vm.L(curPos);
+				Vector2 spVM = vm.WorldCtoViewManC(point);
+				Vector2 epVM = vm.WorldCtoViewManC(curPos);
 				//the exact end point of arrow is the same position as the start point
 				double length = spVM.GetDistanceTo(epVM);
 				Vector2 v1 = epVM.SubtractNormalized(spVM);
@@ -193,8 +193,8 @@ namespace Brivelin.CyCore.Measuring
 				//fill poly
 				gr.FillPolygon(Brushes.Blue, points);
 
-				Vector2 p5 = vm.L(point);
-				Vector2 p6 = vm.L(curPos);
+				Vector2 p5 = vm.WorldCtoViewManC(point);
+				Vector2 p6 = vm.WorldCtoViewManC(curPos);
 
 				//midpoint of p5 and p6
 				Vector2 dp = p5.MidPoint(p6);
@@ -230,8 +230,8 @@ namespace Brivelin.CyCore.Measuring
 				gr.DrawString(label, font, Brushes.Black, ctr.X, ctr.Y, sf);
 
 				//show angle in grad
-				p5 = vm.L(point);
-				p6 = vm.L(curPos);
+				p5 = vm.WorldCtoViewManC(point);
+				p6 = vm.WorldCtoViewManC(curPos);
 
 				//midpoint of p5 and p6
 				dp = p5.MidPoint(p6);

@@ -182,7 +182,7 @@ namespace Brivelin.CyCore.Measuring
                                 Line2 snapLineView = this.snapInfo[0].SnapLine;
                                 // The snapped line is stored in model coordinates by mapping both
                                 // view endpoints through M.
-                                lineForSnap = new Line3(viewMap.M(snapLineView.p1), viewMap.M(snapLineView.p2));
+                                lineForSnap = new Line3(viewMap.ViewManCtoWorldC(snapLineView.p1), viewMap.ViewManCtoWorldC(snapLineView.p2));
 
 								ViewMan2D viewMan2 = viewMap.ViewMan as ViewMan2D;
 								if (viewMan2 == null) return Tool.Result.GoOn;

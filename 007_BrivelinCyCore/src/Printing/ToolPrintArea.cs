@@ -36,11 +36,11 @@ namespace Brivelin.CyCore.Printing
 			if (viewMap != null)
 			{
 				int toggle = 0;
-				toggle = ToggleOffsets.Add(viewMap.M(min));
-				toggle = ToggleOffsets.Add(viewMap.M(new Vector2(max.x,
+				toggle = ToggleOffsets.Add(viewMap.ViewManCtoWorldC(min));
+				toggle = ToggleOffsets.Add(viewMap.ViewManCtoWorldC(new Vector2(max.x,
 					min.y)));
-				toggle = ToggleOffsets.Add(viewMap.M(max));
-				toggle = ToggleOffsets.Add(viewMap.M(new Vector2(min.x,
+				toggle = ToggleOffsets.Add(viewMap.ViewManCtoWorldC(max));
+				toggle = ToggleOffsets.Add(viewMap.ViewManCtoWorldC(new Vector2(min.x,
 					max.y)));
 			}
 		}
@@ -183,7 +183,7 @@ namespace Brivelin.CyCore.Printing
 
 			// The area keeps its size and is shifted by the point in view coordinates; with min
 			// (0,0), max (210,297) and a point at (10,5), the area runs from (10,5) to (220,302).
-			Vector2 o = viewMap.L(point);
+			Vector2 o = viewMap.WorldCtoViewManC(point);
 			BBox2 area = new BBox2(minPos + o, maxPos + o);
 
 			Application.PrintDocument.PrintViewArea(viewMap, area);

@@ -139,7 +139,7 @@ namespace Brivelin.CyCore.Tools
                                 {
                                     while (enumerator3.MoveNext())
                                     {
-                                        Vector3 worldPoint = ep.M(enumerator3.Current);
+                                        Vector3 worldPoint = ep.ViewManCtoWorldC(enumerator3.Current);
                                         box4.AddPoint(worldPoint.x, worldPoint.y, worldPoint.z);
                                     }
                                 }

@@ -92,8 +92,8 @@ namespace Brivelin.CyCore.Tools
 						var vm2d = viewMap as ViewMap2D;
 						if (vm2d != null)
 						{
-							var p1 = vm2d.L(StartPoint);
-							var p2 = vm2d.L(currentPoint);
+							var p1 = vm2d.WorldCtoViewManC(StartPoint);
+							var p2 = vm2d.WorldCtoViewManC(currentPoint);
 							bBox = new BBox2(Util.Min(p1.x, p2.x), Util.Min(p1.y, p2.y), Util.Max(p1.x, p2.x), Util.Max(p1.y, p2.y));
 						}
 

@@ -116,7 +116,7 @@ namespace Brivelin.CyCore.Tools
 							IBounds bounds = new BoundingBox();
 							foreach (Vector2 v in poly.Points)
 							{
-								Vector3 p = viewMap.M(v);
+								Vector3 p = viewMap.ViewManCtoWorldC(v);
 								bounds.AddPoint(p.x, p.y, p.z);
 							}
 							boundingBox.AddBounds(bounds);

@@ -127,7 +127,7 @@ namespace Brivelin.CyCore.Tools
 			// First click only fixes the center, in view coordinates, and opens the options panel.
 			if (_startPoint2D == null)
 			{
-				_startPoint2D = viewMap2D.L(currentPoint);
+				_startPoint2D = viewMap2D.WorldCtoViewManC(currentPoint);
 				optionsControl = new ToolRotateOptionsControl(this);
 				UpdateAllViews(ViewUpdateReason.ClearCursor);
 				cursor = new CursorRotateInViewPlane(this);
@@ -351,7 +351,7 @@ namespace Brivelin.CyCore.Tools
 				return;
 			}
 
-			Vector3 point = viewMap.M(_startPoint2D);
+			Vector3 point = viewMap.ViewManCtoWorldC(_startPoint2D);
 			// The 2D center is mapped back to world space, and the angle is negated as in
 			// ToolRotate.
 			document.RotateObjects(transformableObjects, point, _axis, -_angle, true);

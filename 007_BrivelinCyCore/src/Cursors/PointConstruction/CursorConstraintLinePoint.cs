@@ -71,8 +71,8 @@ namespace Brivelin.CyCore.Cursors.PointConstruction
                 {
                     if (viewMap == tool.StartViewMap)
                     {
-                        Vector2 v1 = viewMap2D.L(tool.ConstraintLine.p1);
-                        Vector2 dirVec = viewMap2D.L(tool.ConstraintLine.p2).SubtractNormalized(v1);
+                        Vector2 v1 = viewMap2D.WorldCtoViewManC(tool.ConstraintLine.p1);
+                        Vector2 dirVec = viewMap2D.WorldCtoViewManC(tool.ConstraintLine.p2).SubtractNormalized(v1);
                         Vector2 p1 = v1.AddedToPoint(maxDistance, dirVec);
                         Vector2 p2 = v1.AddedToPoint(maxDistance, dirVec.Inverted());
                         Point m1 = viewMap2D.ViewManCtoDC(p1);

@@ -39,8 +39,8 @@ namespace Brivelin.CyCore.Cursors.PointConstruction
             {
                if(viewMap == tool.StartViewMap)
                {
-                  Vector2 vp1 = viewMap2D.L(tool.SnapLine.p1);
-                  Vector2 vp2 = viewMap2D.L(tool.SnapLine.p2).SubtractNormalized(vp1);
+                  Vector2 vp1 = viewMap2D.WorldCtoViewManC(tool.SnapLine.p1);
+                  Vector2 vp2 = viewMap2D.WorldCtoViewManC(tool.SnapLine.p2).SubtractNormalized(vp1);
 
                   Vector2 p1 = vp1.AddedToPoint(maxViewDistance, vp2);
                   Vector2 p2 = vp1.AddedToPoint(maxViewDistance, vp2.Inverted() );
@@ -58,8 +58,8 @@ namespace Brivelin.CyCore.Cursors.PointConstruction
             {
                if(viewMap == tool.StartViewMap)
                {
-                  Vector2 vp1 = viewMap2D.L(tool.ConstraintLine.p1);
-                  Vector2 vp2 = viewMap2D.L(tool.ConstraintLine.p2).SubtractNormalized(vp1);
+                  Vector2 vp1 = viewMap2D.WorldCtoViewManC(tool.ConstraintLine.p1);
+                  Vector2 vp2 = viewMap2D.WorldCtoViewManC(tool.ConstraintLine.p2).SubtractNormalized(vp1);
 
                   Vector2 p1 = vp1.AddedToPoint(maxViewDistance, vp2);
                   Vector2 p2 = vp1.AddedToPoint(maxViewDistance, vp2.Inverted() );

@@ -136,7 +136,7 @@ namespace Brivelin.CyCore.Editing.Wizards
             Infragistics.Win.ValueListItem valueListItem3 = new Infragistics.Win.ValueListItem();
             this.label1 = new System.Windows.Forms.Label();
             this.usopScope = new Infragistics.Win.UltraWinEditors.UltraOptionSet();
-            this.fsLbxFoils = new Brivelin.CyCore.Editing.FoilSelectionListBox();
+            this.fsLbxFoils = new Brivelin.CyCore.FoilSelectionListBox();
             ((System.ComponentModel.ISupportInitialize)(this.usopScope)).BeginInit();
             this.SuspendLayout();
             // 
@@ -187,7 +187,7 @@ namespace Brivelin.CyCore.Editing.Wizards
         private System.ComponentModel.IContainer components = null;
         private System.Windows.Forms.Label label1;
         private Infragistics.Win.UltraWinEditors.UltraOptionSet usopScope;
-        private Brivelin.CyCore.Editing.FoilSelectionListBox fsLbxFoils;
+        private Brivelin.CyCore.FoilSelectionListBox fsLbxFoils;
         #endregion
     }
 }

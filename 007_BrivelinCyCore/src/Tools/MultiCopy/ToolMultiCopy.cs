@@ -121,7 +121,7 @@ namespace Brivelin.CyCore.Tools.MultiCopy
 				IBounds newBounds = new BoundingBox();
 				foreach ( Vector2 point in poly2.Points )
 					{
-					v = viewMap2D.M ( point );
+					v = viewMap2D.ViewManCtoWorldC ( point );
 					newBounds.AddPoint(v.x, v.y, v.z);
 					}
 				this.clearanceBounds.AddBounds ( newBounds );

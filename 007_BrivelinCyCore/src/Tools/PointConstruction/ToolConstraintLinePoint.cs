@@ -80,8 +80,8 @@ namespace Brivelin.CyCore.Tools.PointConstruction
                         {
                             // The snapped line is in 2D view coordinates; M maps both ends into 3D
                             // model space before building the constraint.
-                            Vector3 pt1 = viewMap.M(cursorConstraintLinePoint.CurrentSnapLine.p1);
-                            Vector3 pt2 = viewMap.M(cursorConstraintLinePoint.CurrentSnapLine.p2);
+                            Vector3 pt1 = viewMap.ViewManCtoWorldC(cursorConstraintLinePoint.CurrentSnapLine.p1);
+                            Vector3 pt2 = viewMap.ViewManCtoWorldC(cursorConstraintLinePoint.CurrentSnapLine.p2);
 
                             constraintLine = new Line3(pt1, pt2);
                             // Pushing the line onto the constraint stack is what lets step 2 pull
@@ -105,8 +105,8 @@ namespace Brivelin.CyCore.Tools.PointConstruction
                         // CurrentSnapLine is read without a null check; in step 1
                         // ModifyCursorOnReplace keeps it set and translates it to follow the
                         // cursor.
-                        Vector3 pt1 = viewMap.M(cursorConstraintLinePoint.CurrentSnapLine.p1);
-                        Vector3 pt2 = viewMap.M(cursorConstraintLinePoint.CurrentSnapLine.p2);
+                        Vector3 pt1 = viewMap.ViewManCtoWorldC(cursorConstraintLinePoint.CurrentSnapLine.p1);
+                        Vector3 pt2 = viewMap.ViewManCtoWorldC(cursorConstraintLinePoint.CurrentSnapLine.p2);
 
                         constraintLine = new Line3(pt1, pt2);
                         this.ToolConstraintStack.Push(new ToolConstraintLine(constraintLine, true));
@@ -186,7 +186,7 @@ namespace Brivelin.CyCore.Tools.PointConstruction
                     {
                         // The shift is measured from the foot of the perpendicular to the cursor,
                         // so the line moves parallel to itself through the cursor.
-                        Vector2 newCurrentPoint = viewMap2D.L(currentPoint);
+                        Vector2 newCurrentPoint = viewMap2D.WorldCtoViewManC(currentPoint);
 
                         Vector2 lastPerpendicularPoint = cursorConstraintLinePoint.CurrentSnapLine.PerpendicularPoint(newCurrentPoint);
 

@@ -115,7 +115,7 @@ namespace Brivelin.CyCore.Tools.PointConstruction
                             cursorIntersectionPoint.CurrentSnapLine = this.snapInfo[0].SnapLine;
                             // The 2D intersection is mapped into 3D model space, the form
                             // TransferPoint hands back.
-                            cursorIntersectionPoint.IntersectionPoint = viewMap2D.M(intersectionPoint);
+                            cursorIntersectionPoint.IntersectionPoint = viewMap2D.ViewManCtoWorldC(intersectionPoint);
                             return;
                         }
                         else

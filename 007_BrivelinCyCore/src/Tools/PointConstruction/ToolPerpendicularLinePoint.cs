@@ -147,7 +147,7 @@ namespace Brivelin.CyCore.Tools.PointConstruction
                             Line2 snapLine = this.snapInfo[0].SnapLine;
                             // The 2D snap line is lifted into model space so it can be used with
                             // 3D points.
-                            this.snapLine = new Line3(viewMap2D.M(snapLine.p1), viewMap2D.M(snapLine.p2));
+                            this.snapLine = new Line3(viewMap2D.ViewManCtoWorldC(snapLine.p1), viewMap2D.ViewManCtoWorldC(snapLine.p2));
                             return;
                         }
                     }
