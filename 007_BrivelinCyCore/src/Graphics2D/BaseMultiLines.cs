@@ -14,6 +14,7 @@ namespace Brivelin.CyCore.Graphics2D {
 	using Brivelin.CyMath.Geo3D;
 	using Brivelin.CyMath.Collections;
 	using Brivelin.CyCore.V2D;
+	using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 	
 	/// <summary>
 	/// BaseMultiLines inserts multiple lines into the 3D & 2D drawings.

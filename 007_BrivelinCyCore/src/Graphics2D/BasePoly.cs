@@ -12,6 +12,7 @@ namespace Brivelin.CyCore.Graphics2D {
 	using Brivelin.CyMath.Geo2D;
 	using Brivelin.CyMath.Geo3D;
 	using Brivelin.CyMath.Collections;
+	using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 
 	/// <summary>
 	/// BasePoly inserts a poly with one or more points into the 3D & 2D drawings.

@@ -165,7 +165,7 @@ namespace Brivelin.CyCore.Graphics2D
 		{
 			// Free rotation about X, Y or Z is refused. The angle is changed only in the polygon
 			// plane through OnAppliedData.
-			if (CyUtil.FlagSet.AnyFlagsSet(modification,
+			if (Brivelin.PrilaZo.FlagSet.AnyFlagsSet(modification,
 				Modifications.RotateX | Modifications.RotateY | Modifications.RotateZ))
 			{
 				return false;

@@ -167,7 +167,7 @@ namespace Brivelin.CyCore.Graphics2D
 		{
 			// Free 3D rotation is refused. The in-plane angle is changed through the property
 			// panel.
-			if (CyUtil.FlagSet.AnyFlagsSet(modification,
+			if (Brivelin.PrilaZo.FlagSet.AnyFlagsSet(modification,
 				Modifications.RotateX | Modifications.RotateY | Modifications.RotateZ))
 			{
 				return false;

@@ -1,6 +1,5 @@
 using System;
 using System.Runtime.Serialization;
-using A = Brivelin.AString;
 
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;

@@ -21,6 +21,7 @@ using Brivelin.MeltaBex.Public;
 using Brivelin.CySolid.Collections;
 using Brivelin.CyCore.Text;
 using Brivelin.CyCore.Collections;
+using Util = Brivelin.CyMath.Util;
 
 namespace Brivelin.CyCore.Graphics3D
 {

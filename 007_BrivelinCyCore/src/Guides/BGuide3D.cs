@@ -324,7 +324,7 @@ namespace Brivelin.CyCore.Guides {
 			}
 		}
 
-		[CyUtil.Attributes.AssignableProperty(typeof(ResourceHelper), "strCommonProps")]
+		[Brivelin.PrilaZo.Attributes.AssignableProperty(typeof(ResourceHelper), "strCommonProps")]
 		public GuideProperties Props {
 			get { return this.objectProps.GetTypedObject(typeof(GuideProperties)) as GuideProperties; }
 		}

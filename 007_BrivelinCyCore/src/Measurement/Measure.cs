@@ -74,10 +74,10 @@ namespace Brivelin.CyCore.Measurement
             }
 
             // Measure global Unit
-            CyUtil.Unit unit = Application.Settings.Unit.Units[1];
+            Brivelin.PrilaZo.Unit unit = Application.Settings.Unit.Units[1];
             if (unit != null)
             {
-                foreach (CyUtil.UnitDescription d in unit.Descriptions)
+                foreach (Brivelin.PrilaZo.UnitDescription d in unit.Descriptions)
                 {
                     int index = measureUnitComboBox.Items.Add(d.LocalizedName);
                 }
@@ -151,7 +151,7 @@ namespace Brivelin.CyCore.Measurement
                     measureProps.ConformDIN1356 = conformDIN1356CheckBox.Checked;
 
                     // Measure global Unit
-                    CyUtil.Unit unit = Application.Settings.Unit.Units[1];
+                    Brivelin.PrilaZo.Unit unit = Application.Settings.Unit.Units[1];
                     if (unit != null)
                     {
                         // The combo items were added in the order of unit.Descriptions, so the

@@ -12,6 +12,7 @@ namespace Brivelin.CyCore.Printing
 	using Brivelin.CyMath;
 	using Brivelin.CyMath.Geo3D;
 	using Brivelin.PrilaZo;
+	using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 
 
 	public class CustomPrintPreviewDialog : CyDialog

@@ -8,7 +8,7 @@ using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
 using Brivelin.PrilaZo;
 
-using UA = Brivelin.PrilaZo.Assets;
+using UA = A.UA;
 
 
 namespace Brivelin.CyCore.Quantities

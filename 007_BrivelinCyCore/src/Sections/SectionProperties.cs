@@ -12,6 +12,7 @@ namespace Brivelin.CyCore.Sections
 	using Brivelin.CyMath;
 	using Brivelin.PrilaZo;
 	using Brivelin.PrilaZo.Configuration;
+	using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 
 
 	/// <summary>

@@ -11,6 +11,7 @@ namespace Brivelin.CyCore.Sections
 	using Brivelin.CyMath.Geo2D;
 	using Brivelin.CyMath.Geo3D;
 	using Brivelin.PrilaZo;
+	using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 
 
 	public sealed class Sections

@@ -12,6 +12,7 @@ namespace Brivelin.CyCore.Sections
 	using Brivelin.CyMath.Geo3D;
 	using Brivelin.PrilaZo;
 	using Brivelin.CyCore.Tools;
+	using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 
 
 	public class ToolStraightSection : Brivelin.CyCore.Tools.ToolRectangle

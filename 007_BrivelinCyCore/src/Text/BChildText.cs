@@ -8,6 +8,7 @@ namespace Brivelin.CyCore.Text
     using Brivelin.CyMath;
     using Brivelin.CyMath.Geo3D;
     using Brivelin.PrilaZo;
+    using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 
 
     /// <summary>

@@ -14,6 +14,7 @@ namespace Brivelin.CyCore.Text
     using Brivelin.CyMath.Geo3D;
     using Brivelin.PrilaZo;
     using Brivelin.PrilaZo.Attributes;
+    using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 
 
     /// <summary>
@@ -541,6 +542,14 @@ namespace Brivelin.CyCore.Text
 #endregion
 
         #region IToggleOffsetProvider Members
+        /// <summary>
+        /// Gives no offsets here, as a text moves by its insertion point alone; derived texts may override.
+        /// </summary>
+        public virtual bool AddToggleOffsets (Vector3List toggleOffsets, Modifications modification)
+        {
+            return false;
+        }
+
         /// <summary>
         /// Does nothing here; derived texts may override.
         /// </summary>

@@ -144,11 +144,11 @@ namespace Brivelin.CyCore.Text
 		/// </summary>
 		public bool ReadDefaults(CyDialogDefaultsEventArgs eventArgs)
 		{
-			CyUtil.Configuration.CyConfigCategory category = eventArgs.ConfigCategory;
+			Brivelin.PrilaZo.Configuration.CyConfigCategory category = eventArgs.ConfigCategory;
 			if (category == null)
 				return false;
 
-			CyUtil.Configuration.CyConfigOption option;
+			Brivelin.PrilaZo.Configuration.CyConfigOption option;
 
 			option = category.Options["autoPlace"];
 			if ((option != null) && (option.Value != null))
@@ -162,11 +162,11 @@ namespace Brivelin.CyCore.Text
 		}
 		public bool WriteDefaults(CyDialogDefaultsEventArgs eventArgs)
 		{
-			CyUtil.Configuration.CyConfigCategory category = eventArgs.ConfigCategory;
+			Brivelin.PrilaZo.Configuration.CyConfigCategory category = eventArgs.ConfigCategory;
 			if (category == null)
 				return false;
 
-			CyUtil.Configuration.CyConfigOption option;
+			Brivelin.PrilaZo.Configuration.CyConfigOption option;
 
 			// The true argument creates a missing option, so writing always yields both keys. The
 			// result reports whether persisting succeeded.

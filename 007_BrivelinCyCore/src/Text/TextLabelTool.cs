@@ -13,6 +13,7 @@ namespace Brivelin.CyCore.Text
 	using Brivelin.PrilaZo.Windows.Forms;
 
 	using Brivelin.CyGUI.Drawing;
+	using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 
 	/// <summary>
 	/// Two-point tool: the first point picks the object to label, the second places the label.

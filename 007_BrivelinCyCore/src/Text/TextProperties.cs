@@ -283,7 +283,7 @@ namespace Brivelin.CyCore.Text
 
 		public bool ReadDefaults(CyDialogDefaultsEventArgs eventArgs)
 		{
-			CyUtil.Configuration.CyConfigCategory category = eventArgs.ConfigCategory;
+			Brivelin.PrilaZo.Configuration.CyConfigCategory category = eventArgs.ConfigCategory;
 
 			// An embedded category gets its own subcategory so several text blocks, told apart by
 			// PrefixIndex, do not overwrite each other.
@@ -305,7 +305,7 @@ namespace Brivelin.CyCore.Text
 			eventArgs.ConfigCategory = oldCat;
 			eventArgs.PrefixIndex = oldPrefixIndex;
 
-			CyUtil.Configuration.CyConfigOption option;
+			Brivelin.PrilaZo.Configuration.CyConfigOption option;
 
 			option = category.Options["angle"];
 			if ((option != null) && (option.Value != null))
@@ -318,7 +318,7 @@ namespace Brivelin.CyCore.Text
 		}
 		public bool WriteDefaults(CyDialogDefaultsEventArgs eventArgs)
 		{
-			CyUtil.Configuration.CyConfigCategory category = eventArgs.ConfigCategory;
+			Brivelin.PrilaZo.Configuration.CyConfigCategory category = eventArgs.ConfigCategory;
 
 			if (GlobalConfig.IsEmbeddedCategory(category, this))
 				category = GlobalConfig.CreateSubCategory(category, this, eventArgs.PrefixIndex);
@@ -336,7 +336,7 @@ namespace Brivelin.CyCore.Text
 			eventArgs.ConfigCategory = oldCat;
 			eventArgs.PrefixIndex = oldPrefixIndex;
 
-			CyUtil.Configuration.CyConfigOption option;
+			Brivelin.PrilaZo.Configuration.CyConfigOption option;
 
 			option = category.Options["angle", true];
 			if (option != null)

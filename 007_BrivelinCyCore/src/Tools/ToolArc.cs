@@ -43,7 +43,7 @@ namespace Brivelin.CyCore.Tools
             StringBuilder sb = new StringBuilder(ResourceHelper.GetString("ARC-TOOL_STATUS1"));
             sb.Append(" | ");
 
-            CyUtil.Unit unit = Application.DefaultLengthUnit;
+            Brivelin.PrilaZo.Unit unit = Application.DefaultLengthUnit;
 
             // Before any click the status bar shows the cursor position, since there is no centre
             // or radius to report yet.

@@ -52,7 +52,7 @@ namespace Brivelin.CyCore.Tools
             StringBuilder sb = new StringBuilder(ResourceHelper.GetString("CIRCLE-TOOL_STATUS"));
             sb.Append(" | ");
 
-            CyUtil.Unit unit = Application.DefaultLengthUnit;
+            Brivelin.PrilaZo.Unit unit = Application.DefaultLengthUnit;
 
             // With no clicks yet there is nothing to measure, so only the cursor position is
             // shown.

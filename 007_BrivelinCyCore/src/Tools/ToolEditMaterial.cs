@@ -37,7 +37,7 @@ namespace Brivelin.CyCore.Tools
 			ViewMap3D activeViewMap = this.currentViewMap as ViewMap3D;
 			if(activeViewMap == null)
 			{
-				CyUtil.Win32.User32Api.MessageBeep(0x00000030);
+				Brivelin.PrilaZo.Win32.User32Api.MessageBeep(0x00000030);
 				return Result.GoOn;
 			}
 
@@ -45,7 +45,7 @@ namespace Brivelin.CyCore.Tools
 			IMaterial material = activeViewMap.MaterialUnderCursor(this.currentPixPoint, ref objectTransform);
 			if(material == null)
 			{
-				CyUtil.Win32.User32Api.MessageBeep(0x00000030);
+				Brivelin.PrilaZo.Win32.User32Api.MessageBeep(0x00000030);
 				return Result.GoOn;
 			}
 
@@ -53,7 +53,7 @@ namespace Brivelin.CyCore.Tools
 			BaseObject baseObject = (BaseObject) activeViewMap.ObjectUnderCursor(this.currentPixPoint, detArgs);
 			if(baseObject == null)
 			{
-				CyUtil.Win32.User32Api.MessageBeep(0x00000030);
+				Brivelin.PrilaZo.Win32.User32Api.MessageBeep(0x00000030);
 				return Result.GoOn;
 			}
 

@@ -7,6 +7,7 @@ namespace Brivelin.CyCore.Tools
     using Brivelin.MeltaBex.Public;
     using System;
     using System.Text;
+    using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 
     /// <summary>
     /// Draws an ellipse or circle from two or three picked points; while picking, the status bar

@@ -11,6 +11,7 @@ namespace Brivelin.CyCore.Tools
     using Brivelin.MeltaBex.Public;
     using Brivelin.MeltaBex.SceneGraph;
     using System;
+    using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 
     /// <summary>
     /// Moves the selected objects by one shared translation, each object's end point limited by its

@@ -6,7 +6,7 @@ using Brivelin.CyMath.Collections;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.IO;
-using Brivelin.PrilaZo.Resource;
+using Locale = A.UA;
 using Brivelin.CyCore.Cursors;
 
 namespace Brivelin.CyCore.Tools

@@ -9,7 +9,7 @@ using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Graphics3D;
 using Brivelin.MeltaBex.Public;
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Resource;
+using Locale = A.UA;
 
 namespace Brivelin.CyCore.Tools
 {

@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Resource;
 
 namespace Brivelin.CyCore.Tools
 {

@@ -12,7 +12,7 @@ using Brivelin.MeltaBex.Public;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.IO;
-using Brivelin.PrilaZo.Resource;
+using Locale = A.UA;
 
 namespace Brivelin.CyCore.Tools
 {
@@ -125,11 +125,11 @@ namespace Brivelin.CyCore.Tools
             set { angleStep = value; }
         }
 
-        internal override bool HandleError
+        internal virtual bool HandleError
         {
             get
             {
-                return (optionsControl != null) ? base.HandleError : false;
+                return (optionsControl != null);
             }
         }
 
@@ -264,7 +264,7 @@ namespace Brivelin.CyCore.Tools
             }
         }
 
-        public override Result OnMouseWheel(object sender, MouseEventArgs e, IViewMapGeo viewMap)
+        public override Result OnMouseWheel(object sender, System.Windows.Forms.MouseEventArgs e, IViewMapGeo viewMap)
         {
             if (e.Delta > 0)
             {

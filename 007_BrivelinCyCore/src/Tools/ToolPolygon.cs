@@ -5,7 +5,7 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.Resource;
+using Locale = A.UA;
 using System.Text;
 using System.Windows.Forms;
 using Brivelin.CyCore.UndoRedo;
@@ -17,7 +17,6 @@ using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.MeltaBex.Public;
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Resource;
 
 
 namespace Brivelin.CyCore.Tools

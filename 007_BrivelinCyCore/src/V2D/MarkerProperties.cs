@@ -6,7 +6,7 @@ using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Configuration;
-using ResourceHelper = Brivelin.CyCore.UI.Resources;
+using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 
 namespace Brivelin.CyCore.V2D
 {

@@ -88,6 +88,14 @@ namespace Brivelin.CyCore.V2D
             return null;
         }
 
+        /// <summary>
+        /// A grid is a drawing aid of the view, not an object of the document, so it yields none.
+        /// </summary>
+        public override BaseObject CreateBaseObject(ViewMan2D viewMan2D)
+        {
+            return null;
+        }
+
         public override void Draw(ViewMap2D viewMap, Graphics graphics, V2DObjectDrawingFlags drawingFlags)
         {
         }

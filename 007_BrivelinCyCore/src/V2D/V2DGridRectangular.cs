@@ -64,6 +64,14 @@ namespace Brivelin.CyCore.V2D
         }
 
         /// <summary>
+        /// A grid is a drawing aid of the view, not an object of the document, so it yields none.
+        /// </summary>
+        public override BaseObject CreateBaseObject(ViewMan2D viewMan2D)
+        {
+            return null;
+        }
+
+        /// <summary>
         /// Draws the grid points in 2D space.
         /// </summary>
         /// <param name="viewMap">The view mapper to use.</param>

@@ -653,7 +653,7 @@ namespace Brivelin.CyCore.V2D
 					}
 				}
 			}
-			public Brivelin.CyCore.Views.ViewMapHookDelegate ViewMapHook
+			public Brivelin.CyCore.ViewMapHookDelegate ViewMapHook
 			{
 				set {}
 			}

@@ -298,7 +298,7 @@ namespace Brivelin.CyCore.V2D
 			{
 				get { return null; }
 			}
-			public Brivelin.CyCore.Views.ViewMapHookDelegate ViewMapHook
+			public Brivelin.CyCore.ViewMapHookDelegate ViewMapHook
 			{
 				set {}
 			}

@@ -408,9 +408,9 @@ namespace Brivelin.CyCore.Editing.AssignProperties
 					if(false == data.CollectTargetObjects()) {
 						string moreInfo;
 						if(data.TargetType == ChooseTargetData.ChooseTargetType.SelectObjects)
-							moreInfo = CyUtil.Base.ResourceHelper.GetString("CyCore_ChooseTargetPage_NoTargetsInRegionMessage");
+							moreInfo = Brivelin.PrilaZo.ResourceHelper.GetString("CyCore_ChooseTargetPage_NoTargetsInRegionMessage");
 						else
-							moreInfo = CyUtil.Base.ResourceHelper.GetString("CyCore_ChooseTargetPage_NoTargetsMessage");
+							moreInfo = Brivelin.PrilaZo.ResourceHelper.GetString("CyCore_ChooseTargetPage_NoTargetsMessage");
 						var answer = System.Windows.Forms.MessageBox.Show(moreInfo, ParentForm.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning);
 						data.Validated = false;
 					}
@@ -636,7 +636,7 @@ namespace Brivelin.CyCore.Editing.AssignProperties
 
 		public override void SetStatusbarText()
 		{
-			Brivelin.CyCore.Application.StatusbarText = String.Format("CyCore_History_SingleObjLocator_StatusInfo", CyUtil.Base.ResourceHelper.GetString("CyCore_Locator_Cursor"), CyUtil.Base.ResourceHelper.GetString("CyCore_Locator_LMBinfo"));
+			Brivelin.CyCore.Application.StatusbarText = String.Format("CyCore_History_SingleObjLocator_StatusInfo", Brivelin.PrilaZo.ResourceHelper.GetString("CyCore_Locator_Cursor"), Brivelin.PrilaZo.ResourceHelper.GetString("CyCore_Locator_LMBinfo"));
 		}
 
 		public override void OnActivate()

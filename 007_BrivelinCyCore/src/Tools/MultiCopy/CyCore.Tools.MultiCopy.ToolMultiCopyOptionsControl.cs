@@ -5,7 +5,7 @@ namespace Brivelin.CyCore.Tools.MultiCopy
     using System.Drawing;
     using System.Windows.Forms;
     using Brivelin.CyGUI.Controls;
-    using Brivelin.CyMath.Util;
+    using static Brivelin.CyMath.Util;
     using Brivelin.PrilaZo;
     using Infragistics.Win;
     using Infragistics.Win.Misc;
@@ -15,7 +15,7 @@ namespace Brivelin.CyCore.Tools.MultiCopy
     using System.Collections.Generic;
     using Brivelin.CyMath.Collections;
     using Brivelin.CyMath.Geo2D;
-    using Brivelin.CyMath.Util;
+    using static Brivelin.CyMath.Util;
     using Infragistics;
     using Infragistics.Win;
     using Infragistics.Win.UltraWinEditors;

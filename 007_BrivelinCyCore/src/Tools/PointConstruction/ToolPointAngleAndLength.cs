@@ -12,7 +12,7 @@ namespace Brivelin.CyCore.Tools.PointConstruction
 
     using Brivelin.CyCore.Tools.Lines;
 
-    using Brivelin.CyMath.Util;
+    using static Brivelin.CyMath.Util;
 
     /// <summary>
     /// Ein <see cref="Tool" /> das dazu dient ein zweites Punkt durch spezifizieren eines

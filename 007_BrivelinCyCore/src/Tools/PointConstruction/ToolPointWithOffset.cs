@@ -4,7 +4,7 @@ using System.Drawing;
 
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CyMath.Util;
+using static Brivelin.CyMath.Util;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
