@@ -1,0 +1,25 @@
+// stand-in: the resource and configuration names of the core (messages, status bar prompts, option names); returns each name as text.
+namespace Brivelin.CyCore
+{
+	/// <summary>
+	/// stand-in for the missing name class: each member gives its own name as text.
+	/// </summary>
+	internal static class StringEnvironment
+	{
+		internal const string ARGNULL_TARGET = "ARGNULL_TARGET";
+		internal const string BITMAPRESOURCE_BMP_GENERALSETTINGS = "BITMAPRESOURCE_BMP_GENERALSETTINGS";
+		internal const string CONFIG_VALUE_COMMON_LINECOUNT = "CONFIG_VALUE_COMMON_LINECOUNT";
+		internal const string CONFIG_VALUE_COMMON_SHOWBACKGROUND = "CONFIG_VALUE_COMMON_SHOWBACKGROUND";
+		internal const string CONFIG_VALUE_COMMON_SHOWLINEWIDTH = "CONFIG_VALUE_COMMON_SHOWLINEWIDTH";
+		internal const string CONFIG_VALUE_COMMON_USEDMATERIAL = "CONFIG_VALUE_COMMON_USEDMATERIAL";
+		internal const string CONFIG_VALUE_GENERAL_USEWINDOWSFILEDIALOG = "CONFIG_VALUE_GENERAL_USEWINDOWSFILEDIALOG";
+		internal const string EDITPOINTDIALOG_TEXTUE_COORD = "EDITPOINTDIALOG_TEXTUE_COORD";
+		internal const string EDITPOINTDIALOG_TEXTUE_OFFSET = "EDITPOINTDIALOG_TEXTUE_OFFSET";
+		internal const string MESSAGEBOX_STATBAR_CO_EINEKURVE = "MESSAGEBOX_STATBAR_CO_EINEKURVE";
+		internal const string MESSAGEBOX_STATBAR_CO_ERSTEKURVE = "MESSAGEBOX_STATBAR_CO_ERSTEKURVE";
+		internal const string MESSAGEBOX_STATBAR_CO_ZWEITEKURVE = "MESSAGEBOX_STATBAR_CO_ZWEITEKURVE";
+		internal const string MESSAGEBOX_STATBAR_LI_ALTEGERADE = "MESSAGEBOX_STATBAR_LI_ALTEGERADE";
+		internal const string MESSAGEBOX_STATBAR_LI_ALTEGERADEBESTAETIGEN = "MESSAGEBOX_STATBAR_LI_ALTEGERADEBESTAETIGEN";
+		internal const string MESSAGEBOX_STATBAR_UT_POINT = "MESSAGEBOX_STATBAR_UT_POINT";
+	}
+}
