@@ -103,7 +103,7 @@ namespace Brivelin.CyCore.Export
 		{
 			// Guards against re-entry. Every return after the flag is set must clear it again.
 			if (this.updatingDialogData == true)
-				return UpdateDialogDataResult.AlreadyUpdating;
+				return UpdateDialogDataResult.NoOperation;
 
 			this.updatingDialogData = true;
 			

@@ -671,7 +671,7 @@ namespace Brivelin.CyCore.Graphics2D
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, "Exception caught in BSymbol.Stack()", e.Message, LoggingType.Exception);
+                    Logging.Log(this, "Exception caught in BSymbol.Stack()", e.Message, LoggingType.ExceptionCaught);
                 }
 
                 if (newItem != null)
@@ -702,7 +702,7 @@ namespace Brivelin.CyCore.Graphics2D
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, "Exception caught in BSymbol.Stack()", e.Message, LoggingType.Exception);
+                    Logging.Log(this, "Exception caught in BSymbol.Stack()", e.Message, LoggingType.ExceptionCaught);
                 }
             }
 

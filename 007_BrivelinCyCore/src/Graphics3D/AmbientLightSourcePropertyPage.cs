@@ -71,7 +71,7 @@ namespace Brivelin.CyCore.Graphics3D
 				ls.LightColor         = edColor.Color;
 				ls.AmbientIntensity   = edIntensity.Value;
 				ls.ShowLightPreview   = cbShowPreview.Checked;
-				res                   = UpdateDialogDataResult.Updated;
+				res                   = UpdateDialogDataResult.DataValidated;
 			}
 			else
 			{
@@ -172,7 +172,7 @@ namespace Brivelin.CyCore.Graphics3D
 			this.edIntensity.Size = ((System.Drawing.Size)(resources.GetObject("edIntensity.Size")));
 			this.edIntensity.TabIndex = ((int)(resources.GetObject("edIntensity.TabIndex")));
 			this.edIntensity.Value = 1;
-			this.edIntensity.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Percent;
+			this.edIntensity.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Percentage;
 			this.edIntensity.Visible = ((bool)(resources.GetObject("edIntensity.Visible")));
 			// 
 			// lblIntensity

@@ -47,13 +47,13 @@ namespace Brivelin.CyCore.Graphics3D {
 			// here. The flag makes such a nested call a no-op instead of copying half-loaded
 			// controls back over the data.
 			if (this.updatingDialogData) {
-				return UpdateDialogDataResult.NoChanges;
+				return UpdateDialogDataResult.NoOperation;
 			}
 			// The "as" cast yields null for both a null Data and a Data of another type, so one
 			// check covers both cases.
 			BaseMaterialData bmd = this.Data as BaseMaterialData;
 			if (bmd == null) {
-				return UpdateDialogDataResult.Failed;
+				return UpdateDialogDataResult.DataInvalid;
 			}
 			UpdateDialogDataResult result;
 			// Set only after the type check, so an early Failed return never leaves the flag stuck
@@ -82,7 +82,7 @@ namespace Brivelin.CyCore.Graphics3D {
 				// must match PreviewObjectType value order (index 0 is the value 0, and so on). If
 				// nothing is selected, SelectedIndex is -1 and that value is cast as it is.
 				bmd.ObjectType = (PreviewObjectType)this.objectTypeComboBox.SelectedIndex;
-				result = UpdateDialogDataResult.DataPageTainted;
+				result = UpdateDialogDataResult.DataValidated;
 			}
 			else {
 				this.nameTextBox.Text = bmd.Name;
@@ -108,7 +108,7 @@ namespace Brivelin.CyCore.Graphics3D {
 				this.objectTypeComboBox.SelectedIndex = (int)bmd.ObjectType;
 				// Loading reports DataPageUpdated rather than DataPageTainted, because the data
 				// itself is unchanged.
-				result = UpdateDialogDataResult.DataPageUpdated;
+				result = UpdateDialogDataResult.DialogUpdated;
 			}
 			this.updatingDialogData = false;
 			return result;
@@ -256,7 +256,7 @@ namespace Brivelin.CyCore.Graphics3D {
 			this.textureMixNumericEditor.MaxValue = 1D;
 			this.textureMixNumericEditor.Name = "textureMixNumericEditor";
 			this.textureMixNumericEditor.Value = 1D;
-			this.textureMixNumericEditor.ValueType = CyGUI.Controls.NumericValueType.Factor;
+			this.textureMixNumericEditor.ValueType = CyGUI.Controls.NumericValueType.Common;
 			// 
 			// textureMixLabel
 			// 
@@ -272,7 +272,7 @@ namespace Brivelin.CyCore.Graphics3D {
 			this.diffuseIntensityNumericEditor.MaxValue = 1D;
 			this.diffuseIntensityNumericEditor.Name = "diffuseIntensityNumericEditor";
 			this.diffuseIntensityNumericEditor.Value = 0.6D;
-			this.diffuseIntensityNumericEditor.ValueType = CyGUI.Controls.NumericValueType.Factor;
+			this.diffuseIntensityNumericEditor.ValueType = CyGUI.Controls.NumericValueType.Common;
 			// 
 			// baseTextureFileLabel
 			// 
@@ -336,7 +336,7 @@ namespace Brivelin.CyCore.Graphics3D {
 			this.shininessNumericEditor.MaxValue = 1D;
 			this.shininessNumericEditor.Name = "shininessNumericEditor";
 			this.shininessNumericEditor.Value = 1D;
-			this.shininessNumericEditor.ValueType = CyGUI.Controls.NumericValueType.Factor;
+			this.shininessNumericEditor.ValueType = CyGUI.Controls.NumericValueType.Common;
 			// 
 			// specularIntensityLabel
 			// 
@@ -353,7 +353,7 @@ namespace Brivelin.CyCore.Graphics3D {
 			this.specularIntensityNumericEditor.MaxValue = 2D;
 			this.specularIntensityNumericEditor.Name = "specularIntensityNumericEditor";
 			this.specularIntensityNumericEditor.Value = 1D;
-			this.specularIntensityNumericEditor.ValueType = CyGUI.Controls.NumericValueType.Factor;
+			this.specularIntensityNumericEditor.ValueType = CyGUI.Controls.NumericValueType.Common;
 			// 
 			// specularColorLabel
 			// 
@@ -415,7 +415,7 @@ namespace Brivelin.CyCore.Graphics3D {
 			this.transparencyNumericEditor.MaxValue = 1D;
 			this.transparencyNumericEditor.Name = "transparencyNumericEditor";
 			this.transparencyNumericEditor.Value = 1D;
-			this.transparencyNumericEditor.ValueType = CyGUI.Controls.NumericValueType.Factor;
+			this.transparencyNumericEditor.ValueType = CyGUI.Controls.NumericValueType.Common;
 			// 
 			// transparencyLabel
 			// 
@@ -457,7 +457,7 @@ namespace Brivelin.CyCore.Graphics3D {
 			this.emissiveIntensityNumericEditor.MaxValue = 1D;
 			this.emissiveIntensityNumericEditor.Name = "emissiveIntensityNumericEditor";
 			this.emissiveIntensityNumericEditor.Value = 1D;
-			this.emissiveIntensityNumericEditor.ValueType = CyGUI.Controls.NumericValueType.Factor;
+			this.emissiveIntensityNumericEditor.ValueType = CyGUI.Controls.NumericValueType.Common;
 			// 
 			// emissiveIntensityLabel
 			// 
@@ -500,7 +500,7 @@ namespace Brivelin.CyCore.Graphics3D {
 			this.normalMapGainNumericEditor.MinValue = -1D;
 			this.normalMapGainNumericEditor.Name = "normalMapGainNumericEditor";
 			this.normalMapGainNumericEditor.Value = 1D;
-			this.normalMapGainNumericEditor.ValueType = CyGUI.Controls.NumericValueType.Factor;
+			this.normalMapGainNumericEditor.ValueType = CyGUI.Controls.NumericValueType.Common;
 			// 
 			// normalMapGainLabel
 			// 
@@ -603,6 +603,7 @@ namespace Brivelin.CyCore.Graphics3D {
 		private NumericEditor textureMixNumericEditor;
 		private CheckBox reflectionMapCheckBox;
 		private FilePicker baseTextureFilePicker;
+		private GroupBox emissiveGroupBox;
 		private ColorSelector emissiveColorSelector;
 		private Label emissiveColorLabel;
 		private NumericEditor emissiveIntensityNumericEditor;

@@ -39,7 +39,7 @@ namespace Brivelin.CyCore.Graphics3D
 			if (lightSourceProperties == null)
 			{
 				this.updatingDialogData = false;
-				return UpdateDialogDataResult.InvalidData;
+				return UpdateDialogDataResult.DataInvalid;
 			}
 			UpdateDialogDataResult result;
 			if (updateDialogData)
@@ -62,7 +62,7 @@ namespace Brivelin.CyCore.Graphics3D
 				// range of 1 to 35 keeps it positive.
 				lightSourceProperties.ShadowSamples = (int)this.m_ShadowSamplesValueTb.Value;
 				lightSourceProperties.CastsSmoothShadows = this.m_CastsSmoothShadowsCheckBox.Checked;
-				result = UpdateDialogDataResult.DataUpdated;
+				result = UpdateDialogDataResult.DataValidated;
 			}
 			else
 			{
@@ -82,7 +82,7 @@ namespace Brivelin.CyCore.Graphics3D
 				this.m_RadiusValueTb.Value = lightSourceProperties.Radius;
 				this.m_ShadowSamplesValueTb.Value = (double)lightSourceProperties.ShadowSamples;
 				this.m_CastsSmoothShadowsCheckBox.Checked = lightSourceProperties.CastsSmoothShadows;
-				result = UpdateDialogDataResult.DataRead;
+				result = UpdateDialogDataResult.DataValidated;
 			}
 			// Radius and samples only matter for smooth shadows. They are enabled from the
 			// checkbox after both reading and writing, so the controls always follow its current
@@ -164,7 +164,7 @@ namespace Brivelin.CyCore.Graphics3D
 			this.m_IntensityValueTb.MaxValue = 1.0;
 			this.m_IntensityValueTb.Name = "m_IntensityValueTb";
 			this.m_IntensityValueTb.Value = 1.0;
-			this.m_IntensityValueTb.ValueType = NumericValueType.Generic;
+			this.m_IntensityValueTb.ValueType = NumericValueType.Common;
 			this.m_DirectionGroup.Controls.Add(this.m_ThetaLabel);
 			this.m_DirectionGroup.Controls.Add(this.m_PhiLabel);
 			this.m_DirectionGroup.Controls.Add(this.m_DirectPhi);
@@ -203,7 +203,7 @@ namespace Brivelin.CyCore.Graphics3D
 			componentResourceManager.ApplyResources(this.m_RadiusValueTb, "m_RadiusValueTb");
 			this.m_RadiusValueTb.MaxValue = 1.0;
 			this.m_RadiusValueTb.Name = "m_RadiusValueTb";
-			this.m_RadiusValueTb.ValueType = NumericValueType.Distance;
+			this.m_RadiusValueTb.ValueType = NumericValueType.Length;
 			componentResourceManager.ApplyResources(this.m_CastsSmoothShadowsCheckBox, "m_CastsSmoothShadowsCheckBox");
 			this.m_CastsSmoothShadowsCheckBox.Name = "m_CastsSmoothShadowsCheckBox";
 			this.m_ShadowSamplesValueTb.BackColor = Color.Transparent;

@@ -88,7 +88,7 @@ namespace Brivelin.CyCore.Graphics3D
 				m_SpotLightSourceProperties.ShadowSamples = (int)m_neShadowSamples.Value;
 				m_SpotLightSourceProperties.CastsSmoothShadows = m_cbCastSmotheShadows.Checked;
 
-				result = Brivelin.CyGUI.Base.UpdateDialogDataResult.Updated;
+				result = Brivelin.CyGUI.Base.UpdateDialogDataResult.DataValidated;
 			}
 			else
 			{
@@ -133,7 +133,7 @@ namespace Brivelin.CyCore.Graphics3D
 				m_neShadowSamples.Value = m_SpotLightSourceProperties.ShadowSamples;
 				m_cbCastSmotheShadows.Checked = m_SpotLightSourceProperties.CastsSmoothShadows;
 
-				result = Brivelin.CyGUI.Base.UpdateDialogDataResult.Unchanged;
+				result = Brivelin.CyGUI.Base.UpdateDialogDataResult.NoOperation;
 			}
 
 			UpdateDlgCtrls();
@@ -292,7 +292,7 @@ namespace Brivelin.CyCore.Graphics3D
 			this.m_neLightIntensity.MaxValue = 1;
 			this.m_neLightIntensity.Name = "m_neLightIntensity";
 			this.m_neLightIntensity.Value = 1;
-			this.m_neLightIntensity.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Double01;
+			this.m_neLightIntensity.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			//
 			// gbSpotCutoff
 			//
@@ -320,7 +320,7 @@ namespace Brivelin.CyCore.Graphics3D
 			this.m_neSpotCutoffExponent.MaxValue = 1;
 			this.m_neSpotCutoffExponent.Name = "m_neSpotCutoffExponent";
 			this.m_neSpotCutoffExponent.Value = 1;
-			this.m_neSpotCutoffExponent.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Double01;
+			this.m_neSpotCutoffExponent.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			//
 			// m_neSpotCutoffAngle
 			//
@@ -329,7 +329,7 @@ namespace Brivelin.CyCore.Graphics3D
 			this.m_neSpotCutoffAngle.MaxValue = 3.1415926535897931;
 			this.m_neSpotCutoffAngle.Name = "m_neSpotCutoffAngle";
 			this.m_neSpotCutoffAngle.Value = 1;
-			this.m_neSpotCutoffAngle.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Double0Pi;
+			this.m_neSpotCutoffAngle.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			//
 			// gbDirection
 			//
@@ -358,7 +358,7 @@ namespace Brivelin.CyCore.Graphics3D
 			this.m_neDirectionElevation.MinValue = -1.5707963267948966;
 			this.m_neDirectionElevation.Name = "m_neDirectionElevation";
 			this.m_neDirectionElevation.Value = 1;
-			this.m_neDirectionElevation.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Double0Pi;
+			this.m_neDirectionElevation.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			//
 			// m_neDirectionRotation
 			//
@@ -367,7 +367,7 @@ namespace Brivelin.CyCore.Graphics3D
 			this.m_neDirectionRotation.MaxValue = 6.2831853071795862;
 			this.m_neDirectionRotation.Name = "m_neDirectionRotation";
 			this.m_neDirectionRotation.Value = 1;
-			this.m_neDirectionRotation.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Double0Pi;
+			this.m_neDirectionRotation.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			//
 			// gbPosition
 			//
@@ -403,7 +403,7 @@ namespace Brivelin.CyCore.Graphics3D
 			this.m_nePositionX.MinValue = -10000;
 			this.m_nePositionX.Name = "m_nePositionX";
 			this.m_nePositionX.Value = 1;
-			this.m_nePositionX.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Double;
+			this.m_nePositionX.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			//
 			// m_nePositionY
 			//
@@ -413,7 +413,7 @@ namespace Brivelin.CyCore.Graphics3D
 			this.m_nePositionY.MinValue = -10000;
 			this.m_nePositionY.Name = "m_nePositionY";
 			this.m_nePositionY.Value = 1;
-			this.m_nePositionY.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Double;
+			this.m_nePositionY.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			//
 			// m_nePositionZ
 			//
@@ -423,7 +423,7 @@ namespace Brivelin.CyCore.Graphics3D
 			this.m_nePositionZ.MinValue = -10000;
 			this.m_nePositionZ.Name = "m_nePositionZ";
 			this.m_nePositionZ.Value = 1;
-			this.m_nePositionZ.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Double;
+			this.m_nePositionZ.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			//
 			// gbLightAttenuation
 			//
@@ -464,7 +464,7 @@ namespace Brivelin.CyCore.Graphics3D
 			this.m_neAttenuation.MaxValue = 1;
 			this.m_neAttenuation.Name = "m_neAttenuation";
 			this.m_neAttenuation.Value = 1;
-			this.m_neAttenuation.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Double01;
+			this.m_neAttenuation.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			//
 			// gbVarious
 			//
@@ -507,7 +507,7 @@ namespace Brivelin.CyCore.Graphics3D
 			resources.ApplyResources(this.m_neLightRadius, "m_neLightRadius");
 			this.m_neLightRadius.MaxValue = 1;
 			this.m_neLightRadius.Name = "m_neLightRadius";
-			this.m_neLightRadius.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Double;
+			this.m_neLightRadius.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			//
 			// SpotLightSourcePropertyPage
 			//

@@ -142,12 +142,12 @@ namespace Brivelin.CyCore.Graphics3D
         {
             if (this.updatingDialogData)
             {
-                return Brivelin.CyGUI.Base.UpdateDialogDataResult.NothingChanged;
+                return Brivelin.CyGUI.Base.UpdateDialogDataResult.NoOperation;
             }
             SunAndMoonData data = base.Data as SunAndMoonData;
             if (data == null)
             {
-                return Brivelin.CyGUI.Base.UpdateDialogDataResult.InvalidData;
+                return Brivelin.CyGUI.Base.UpdateDialogDataResult.DataInvalid;
             }
             // Held until the end so that control events raised while controls are written do not
             // start a nested update.
@@ -185,7 +185,7 @@ namespace Brivelin.CyCore.Graphics3D
                         data.TimeZone = dataValue.UtcOffset.Hours;
                     }
                 }
-                result = Brivelin.CyGUI.Base.UpdateDialogDataResult.DialogDataUpdated;
+                result = Brivelin.CyGUI.Base.UpdateDialogDataResult.DataValidated;
             }
             else
             {
@@ -403,7 +403,7 @@ namespace Brivelin.CyCore.Graphics3D
             this.ambientIntensityEdit.MaxValue = 1.0;
             this.ambientIntensityEdit.Name = "ambientIntensityEdit";
             this.ambientIntensityEdit.Value = 1.0;
-            this.ambientIntensityEdit.ValueType = NumericValueType.Fraction;
+            this.ambientIntensityEdit.ValueType = NumericValueType.Common;
             this.ambientColorSelector.Color = Color.White;
             manager.ApplyResources(this.ambientColorSelector, "ambientColorSelector");
             this.ambientColorSelector.Name = "ambientColorSelector";
@@ -430,7 +430,7 @@ namespace Brivelin.CyCore.Graphics3D
             this.moonIntensityEdit.MaxValue = 1.0;
             this.moonIntensityEdit.Name = "moonIntensityEdit";
             this.moonIntensityEdit.Value = 1.0;
-            this.moonIntensityEdit.ValueType = NumericValueType.Fraction;
+            this.moonIntensityEdit.ValueType = NumericValueType.Common;
             this.moonColorSelector.Color = Color.White;
             manager.ApplyResources(this.moonColorSelector, "moonColorSelector");
             this.moonColorSelector.Name = "moonColorSelector";
@@ -453,7 +453,7 @@ namespace Brivelin.CyCore.Graphics3D
             this.sunIntensityEdit.MaxValue = 1.0;
             this.sunIntensityEdit.Name = "sunIntensityEdit";
             this.sunIntensityEdit.Value = 1.0;
-            this.sunIntensityEdit.ValueType = NumericValueType.Fraction;
+            this.sunIntensityEdit.ValueType = NumericValueType.Common;
             this.sunColorSelector.Color = Color.White;
             manager.ApplyResources(this.sunColorSelector, "sunColorSelector");
             this.sunColorSelector.Name = "sunColorSelector";

@@ -207,7 +207,7 @@ namespace Brivelin.CyCore.Graphics3D {
          resources.ApplyResources(this.posV, A.UA.L(118083));
          this.posV.Name = A.UA.L(118083);
          this.posV.Value = 1D;
-         this.posV.ValueType = Brivelin.CyGUI.Controls.NumericValueType.REAL;
+         this.posV.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
          this.posV.ValueChanging += new System.EventHandler(this.ValueChanged);
          // 
          // posU
@@ -216,7 +216,7 @@ namespace Brivelin.CyCore.Graphics3D {
          resources.ApplyResources(this.posU, A.UA.L(118122));
          this.posU.Name = A.UA.L(118122);
          this.posU.Value = 1D;
-         this.posU.ValueType = Brivelin.CyGUI.Controls.NumericValueType.REAL;
+         this.posU.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
          this.posU.ValueChanging += new System.EventHandler(this.ValueChanged);
          // 
          // LblV
@@ -241,7 +241,7 @@ namespace Brivelin.CyCore.Graphics3D {
          this.angle.MaxValue = 6.2831853071795862D;
          this.angle.Name = A.UA.L(118276);
          this.angle.Value = 1D;
-         this.angle.ValueType = Brivelin.CyGUI.Controls.NumericValueType.ANGLE;
+         this.angle.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Angle;
          this.angle.ValueChanging += new System.EventHandler(this.ValueChanged);
          // 
          // ultraGroupBox2
@@ -292,7 +292,7 @@ namespace Brivelin.CyCore.Graphics3D {
          this.heightScale.MaxValue = 10000D;
          this.heightScale.Name = A.UA.L(118481);
          this.heightScale.Value = 1D;
-         this.heightScale.ValueType = Brivelin.CyGUI.Controls.NumericValueType.REAL;
+         this.heightScale.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
          this.heightScale.ValueChanging += new System.EventHandler(this.ValueChanged);
          // 
          // widthScale
@@ -302,7 +302,7 @@ namespace Brivelin.CyCore.Graphics3D {
          this.widthScale.MaxValue = 10000D;
          this.widthScale.Name = A.UA.L(118514);
          this.widthScale.Value = 1D;
-         this.widthScale.ValueType = Brivelin.CyGUI.Controls.NumericValueType.REAL;
+         this.widthScale.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
          this.widthScale.ValueChanging += new System.EventHandler(this.ValueChanged);
          // 
          // TextureEditor

@@ -138,7 +138,7 @@ namespace Brivelin.CyCore.Graphics3D
       //like in CyDioalogPages we include protection against recursive calls after calling 
       //UpdatePage on this type of page (see deinition of CyUserDialogPage type)
       if(updatingDialogData) {
-        return UpdateDialogDataResult.NothingChanged;
+        return UpdateDialogDataResult.NoOperation;
       }
       updatingDialogData = true;
 
@@ -148,11 +148,11 @@ namespace Brivelin.CyCore.Graphics3D
       ViewPointProperties properties = (Data as ViewPointProperties);
       if(properties == null) {
         updatingDialogData = false;
-        return UpdateDialogDataResult.NoData;
+        return UpdateDialogDataResult.DataTypeInvalid;
       }
 
       if(updateDialogData) {
-        result = UpdateDialogDataResult.ControlsUpdated;
+        result = UpdateDialogDataResult.DialogUpdated;
       } 
       else {
         //an empty name gets a default name that is unique for the foil
@@ -165,7 +165,7 @@ namespace Brivelin.CyCore.Graphics3D
         }
         // This runs after the default name is chosen, so the text box shows the final unique name.
         _txtBoxName.Text = properties.ObjectName;
-        result = UpdateDialogDataResult.DataUpdated;
+        result = UpdateDialogDataResult.DataValidated;
       }
       // free protection flag
       updatingDialogData = false;

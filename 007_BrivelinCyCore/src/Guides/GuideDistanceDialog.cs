@@ -47,7 +47,7 @@ namespace Brivelin.CyCore.Guides {
             // True copies the editor into the data. False refreshes the editor from the data.
             if (updateDialogData) {
                 a.ParallelDistance = _numNumber.Value;
-                c = UpdateDialogDataResult.DialogDataUpdated;
+                c = UpdateDialogDataResult.DataValidated;
             }
             else {
                 _numNumber.Value = a.ParallelDistance;
@@ -67,7 +67,7 @@ namespace Brivelin.CyCore.Guides {
             resources.ApplyResources(_numNumber, "_numNumber");
             _numNumber.Name = "_numNumber";
             _numNumber.Value = 1;
-            _numNumber.ValueType = NumericValueType.Distance;
+            _numNumber.ValueType = NumericValueType.Length;
             resources.ApplyResources(_labShortcutKeyMove, "_labShortcutKeyMove");
             _labShortcutKeyMove.Name = "_labShortcutKeyMove";
             resources.ApplyResources(this, "$this");

@@ -261,12 +261,12 @@ namespace Brivelin.CyCore.Guides
             // Blocks reentry while controls are being filled, since their change events call back
             // here.
             if (this.updatingDialogData)
-                return UpdateDialogDataResult.NoChanges;
+                return UpdateDialogDataResult.NoOperation;
 
             GuideProperties dlgData = this.Data as GuideProperties;
 
             if (dlgData == null)
-                return UpdateDialogDataResult.InvalidData;
+                return UpdateDialogDataResult.DataInvalid;
 
             this.updatingDialogData = true;
 

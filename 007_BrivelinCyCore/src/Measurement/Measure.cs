@@ -97,13 +97,13 @@ namespace Brivelin.CyCore.Measurement
             // without it they would write partly updated state.
             if ( updatingDialogData )
             {
-                return UpdateDialogDataResult.None;
+                return UpdateDialogDataResult.NoOperation;
             }
 
             MeasureProperties measureProps = Data as MeasureProperties;
             if ( measureProps == null )
             {
-                return UpdateDialogDataResult.Error;
+                return UpdateDialogDataResult.DataInvalid;
             }
 
             updatingDialogData = true;

@@ -71,10 +71,10 @@ namespace Brivelin.CyCore.Measurement
 			// A re-entrant call while the editors are being written or read returns NoData and
 			// does not touch the data.
 			if (updatingDialogData)
-				return UpdateDialogDataResult.NoData;
+				return UpdateDialogDataResult.DataTypeInvalid;
 			MeasureProperties params_ = this.Data as MeasureProperties;
 			if (params_ == null)
-				return UpdateDialogDataResult.Failed;
+				return UpdateDialogDataResult.DataInvalid;
 
 			// Setting the flag before the editors are written keeps change events raised by those
 			// writes from starting a second update.
@@ -90,14 +90,14 @@ namespace Brivelin.CyCore.Measurement
 					extensionRepeater.Value = params_.ExtensionLength;
 					guideLengthRepeater.Value = params_.GuideLength;
 					marginLengthRepeater.Value = params_.MarginLength;
-					return UpdateDialogDataResult.OK;
+					return UpdateDialogDataResult.DialogUpdated;
 				}
 				else
 				{
 					params_.ExtensionLength = extensionRepeater.Value;
 					params_.GuideLength = guideLengthRepeater.Value;
 					params_.MarginLength = marginLengthRepeater.Value;
-					return UpdateDialogDataResult.Changed;
+					return UpdateDialogDataResult.DataValidated;
 				}
 			}
 			finally

@@ -61,9 +61,9 @@ namespace Brivelin.CyCore.Measurement
 			// A nested call made while an update is running returns NoData instead of entering
 			// again.
 			if (updatingDialogData)
-				return UpdateDialogDataResult.NoData;
+				return UpdateDialogDataResult.DataTypeInvalid;
 			if (!(Data is MeasureProperties))
-				return UpdateDialogDataResult.Failed;
+				return UpdateDialogDataResult.DataInvalid;
 
 			// The flag is cleared in the finally block, so an early return or an exception cannot
 			// leave the page blocked.
@@ -73,11 +73,11 @@ namespace Brivelin.CyCore.Measurement
 			{
 				if (!updateDialogData)
 				{
-					return UpdateDialogDataResult.OK;
+					return UpdateDialogDataResult.DialogUpdated;
 				}
 				else
 				{
-					return UpdateDialogDataResult.Changed;
+					return UpdateDialogDataResult.DataValidated;
 				}
 			}
 			finally

@@ -86,12 +86,12 @@ namespace Brivelin.CyCore.Measuring
 			// Re-entrancy guard: a nested call while the flag is set returns Error without
 			// touching the controls or the properties.
 			if (this.updatingDialogData)
-				return UpdateDialogDataResult.Error;
+				return UpdateDialogDataResult.DataInvalid;
 
 			MeasuringProperties props = Data as MeasuringProperties;
 			
 			if (props == null) 
-				return UpdateDialogDataResult.InvalidData;
+				return UpdateDialogDataResult.DataInvalid;
 
 			UpdateDialogDataResult result;
 			this.updatingDialogData = true;
@@ -104,13 +104,13 @@ namespace Brivelin.CyCore.Measuring
 
 				// Loading controls from the properties reports UpdatingFailed, not Updated, so
 				// only the direction that writes into the properties counts as an update.
-				result = UpdateDialogDataResult.UpdatingFailed;
+				result = UpdateDialogDataResult.NoOperation;
 			}
 			else // update props (data from dialog controls)
 			{
 				props.Permanent = this.PermanentCheckBox.Checked;
 
-				result = UpdateDialogDataResult.Updated;
+				result = UpdateDialogDataResult.DataValidated;
 			}
 
 			this.updatingDialogData = false;

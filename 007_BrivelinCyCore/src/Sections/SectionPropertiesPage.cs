@@ -158,7 +158,7 @@ namespace Brivelin.CyCore.Sections
 		{
 			if (updatingDialogData)
 			{
-				return UpdateDialogDataResult.Unchanged;
+				return UpdateDialogDataResult.NoOperation;
 			}
 			else
 			{
@@ -180,13 +180,13 @@ namespace Brivelin.CyCore.Sections
 				// option set must match the SectionDisplayFormat order.
 				data.DisplayFormat = (SectionDisplayFormat) this.optionSet1.CheckedIndex;
 				data.SymbolColor = this.csSymbolColor.Color;
-				result = UpdateDialogDataResult.Updated;
+				result = UpdateDialogDataResult.DataValidated;
 			}
 			else
 			{
 				this.optionSet1.CheckedIndex = (int) data.DisplayFormat;
 				this.csSymbolColor.Color = data.SymbolColor;
-				result = UpdateDialogDataResult.OK;
+				result = UpdateDialogDataResult.DialogUpdated;
 			}
 			
 			this.updatingDialogData = false;

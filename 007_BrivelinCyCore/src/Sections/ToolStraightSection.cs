@@ -70,7 +70,7 @@ namespace Brivelin.CyCore.Sections
 				}
 				catch (Exception e)
 				{
-					Logging.Log(this, UA.L(16133), e, LoggingType.Exception);
+					Logging.Log(this, UA.L(16133), e, LoggingType.ExceptionCaught);
 				}
 				finally
 				{
@@ -160,7 +160,7 @@ namespace Brivelin.CyCore.Sections
 			}
 			catch (Exception e)
 			{
-				Logging.Log(null, UA.L(16290), e, LoggingType.Exception);
+				Logging.Log(null, UA.L(16290), e, LoggingType.ExceptionCaught);
 			}
 		}
 

@@ -71,14 +71,14 @@ namespace Brivelin.CyCore.Text
 			// raise change events that call back into this method.
 			if (updatingDialogData)
 			{
-				return UpdateDialogDataResult.AlreadyUpdating;
+				return UpdateDialogDataResult.NoOperation;
 			}
 
 			ChildTextLabelProperties textLabelProperties = Data as ChildTextLabelProperties;
 
 			if (textLabelProperties == null)
 			{
-				return UpdateDialogDataResult.NoData;
+				return UpdateDialogDataResult.DataTypeInvalid;
 			}
 
 			// Every path after this point resets the flag at the end; an exception in between
@@ -102,7 +102,7 @@ namespace Brivelin.CyCore.Text
 				// stay in enum order with no gaps.
 				textLabelProperties.LabelType = (ChildTextLabelType)this.comboBoxStyle.SelectedIndex;
 
-				result = UpdateDialogDataResult.Success;
+				result = UpdateDialogDataResult.DataValidated;
 			}
 			else
 			{
@@ -118,7 +118,7 @@ namespace Brivelin.CyCore.Text
 				// out-of-range index throws.
 				this.comboBoxStyle.SelectedIndex = (int)textLabelProperties.LabelType;
 
-				result = UpdateDialogDataResult.ControlsUpdated;
+				result = UpdateDialogDataResult.DialogUpdated;
 			}
 
 			// Enabling is refreshed in both directions, so it reflects the checkboxes after either

@@ -40,12 +40,12 @@ namespace Brivelin.CyCore.Text
 		{
 			// A nested call returns Skipped and changes nothing.
 			if (updatingDialogData)
-				return UpdateDialogDataResult.Skipped;
+				return UpdateDialogDataResult.NoOperation;
 
 			ChildTextProperties dialogData = Data as ChildTextProperties;
 			// Without ChildTextProperties data the page cannot work, so the call aborts.
 			if (dialogData == null)
-				return UpdateDialogDataResult.AbortError;
+				return UpdateDialogDataResult.DataInvalid;
 
 			updatingDialogData = true;
 			UpdateDialogDataResult res;
@@ -55,14 +55,14 @@ namespace Brivelin.CyCore.Text
 				dialogData.AutoPlace = checkBoxAutoPlace.Checked;
 				dialogData.AutoText = checkBoxAutoText.Checked;
 
-				res = UpdateDialogDataResult.UpdatedDialogData;
+				res = UpdateDialogDataResult.DataValidated;
 			}
 			else
 			{
 				checkBoxAutoPlace.Checked = dialogData.AutoPlace;
 				checkBoxAutoText.Checked = dialogData.AutoText;
 
-				res = UpdateDialogDataResult.UpdatedControls;
+				res = UpdateDialogDataResult.DialogUpdated;
 			}
 
 			updatingDialogData = false;

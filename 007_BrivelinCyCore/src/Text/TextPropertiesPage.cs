@@ -29,13 +29,13 @@ namespace Brivelin.CyCore.Text
 		protected override UpdateDialogDataResult UpdateDialogData(bool updateDialogData)
 		{
 			if (updatingDialogData)
-				return UpdateDialogDataResult.Skipped;
+				return UpdateDialogDataResult.NoOperation;
 
 			// A nested call returns Skipped and changes nothing; without TextProperties data the
 			// call aborts.
 			TextProperties dialogData = Data as TextProperties;
 			if (dialogData == null)
-				return UpdateDialogDataResult.AbortError;
+				return UpdateDialogDataResult.DataInvalid;
 
 			updatingDialogData = true;
 			UpdateDialogDataResult res;
@@ -49,7 +49,7 @@ namespace Brivelin.CyCore.Text
 
 				dialogData.Angle = richTextEdit.TextAngle;
 
-				res = UpdateDialogDataResult.UpdatedDialogData;
+				res = UpdateDialogDataResult.DataValidated;
 			}
 			else
 			{
@@ -57,7 +57,7 @@ namespace Brivelin.CyCore.Text
 
 				richTextEdit.TextAngle = dialogData.Angle;
 
-				res = UpdateDialogDataResult.UpdatedControls;
+				res = UpdateDialogDataResult.DialogUpdated;
 			}
 
 			updatingDialogData = false;

@@ -67,7 +67,7 @@ namespace Brivelin.CyCore.Tools
             this.distanceEdit.MinValue = -100;
             this.distanceEdit.Name = "distanceEdit";
             this.distanceEdit.Value = 1;
-            this.distanceEdit.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Metric;
+            this.distanceEdit.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             this.distanceEdit.ValueChanging += new EventHandler(distanceEdit_ValueChanging);
             this.distanceEdit.ValueChanged += new EventHandler(distanceEdit_ValueChanged);
 

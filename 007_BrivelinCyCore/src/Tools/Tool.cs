@@ -528,7 +528,7 @@ namespace Brivelin.CyCore.Tools
          {
             // Any exception is logged and the key is treated as GoOn, so the tool stack keeps
             // running.
-            Logging.Log(this, exception.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, exception.StackTrace, LoggingType.ExceptionCaught);
          }
          return Result.GoOn;
       }
@@ -611,7 +611,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
          return Result.GoOn;
       }
@@ -662,7 +662,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
          return Result.GoOn;
       }
@@ -694,7 +694,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
          return Result.GoOn;
       }
@@ -748,7 +748,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
 
@@ -769,7 +769,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
 
@@ -789,7 +789,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
 
       }
@@ -806,7 +806,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
 
@@ -823,7 +823,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
 
@@ -861,7 +861,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
 
@@ -878,7 +878,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
 
@@ -895,7 +895,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
 
@@ -912,7 +912,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
 
@@ -929,7 +929,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
 
@@ -947,7 +947,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
 
@@ -983,7 +983,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
 
@@ -1000,7 +1000,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
    #endregion menu handling
@@ -1028,7 +1028,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception e)
          {
-            Logging.Log(null, e.StackTrace, LoggingType.StackTrace);
+            Logging.Log(null, e.StackTrace, LoggingType.ExceptionCaught);
          }
       }
    #endregion static helpers
@@ -1064,7 +1064,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
          return Result.GoOn;
       }
@@ -1109,7 +1109,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
 
@@ -1167,7 +1167,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
    #endregion virtuals
@@ -1236,7 +1236,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
 
@@ -1276,7 +1276,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
 
@@ -1315,7 +1315,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(this, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
          }
       }
 
@@ -1436,7 +1436,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(null, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(null, ex.StackTrace, LoggingType.ExceptionCaught);
          }
          return 0;
       }
@@ -1481,7 +1481,7 @@ namespace Brivelin.CyCore.Tools
          }
          catch (System.Exception ex)
          {
-            Logging.Log(null, ex.StackTrace, LoggingType.StackTrace);
+            Logging.Log(null, ex.StackTrace, LoggingType.ExceptionCaught);
             return null;
          }
       }

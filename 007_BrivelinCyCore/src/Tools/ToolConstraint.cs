@@ -41,11 +41,11 @@ namespace Brivelin.CyCore.Tools
             if (point != null)
 			{
 				if (this.disableXAxis)
-					point.x = tool.T.x;
+					point.x = tool.LastCurrentPoint.x;
 				if (this.disableYAxis)
-					point.y = tool.T.y;
+					point.y = tool.LastCurrentPoint.y;
 				if (this.disableZAxis)
-					point.z = tool.T.z;
+					point.z = tool.LastCurrentPoint.z;
 			}
             return (this.disableXAxis || this.disableYAxis || this.disableZAxis);
         }

@@ -89,7 +89,7 @@ namespace Brivelin.CyCore.Tools
                 else
                     pOVData.TargetViewMap = pOVData.ViewMaps[this.comboBox.SelectedIndex];
                
-                result = UpdateDialogDataResult.DataRead;
+                result = UpdateDialogDataResult.DataValidated;
             }
             else
             {
@@ -196,7 +196,7 @@ namespace Brivelin.CyCore.Tools
             this.height.MaxValue = 10;
             this.height.Name = "height";
             this.height.Value = 1.75;
-            this.height.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Metric;
+            this.height.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             //label9
             resources.ApplyResources(this.label9, "label9");
             this.label9.Name = "label9";

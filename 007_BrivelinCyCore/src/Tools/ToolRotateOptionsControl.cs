@@ -144,7 +144,7 @@ namespace Brivelin.CyCore.Tools
 			this._angleEditor.Name = UA.UA.L(10143);
 			this._angleEditor.RoundValue = false;
 			this._angleEditor.Value = 1.0;
-			this._angleEditor.ValueType = NumericValueType.Rad;
+			this._angleEditor.ValueType = NumericValueType.Common;
 			this._angleEditor.ValueChanging += new EventHandler(this.OnAngleValueChanging);
 			this._angleEditor.ValueChanged += new EventHandler(this.OnAngleValueChanged);
             resources.ApplyResources(this._finishButton, UA.UA.L(38868));

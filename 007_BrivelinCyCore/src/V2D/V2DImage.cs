@@ -165,7 +165,7 @@ namespace Brivelin.CyCore.V2D
             catch (Exception exc) {
                 // All drawing failures are swallowed and logged so one bad image does not stop the
                 // rest of the view from painting.
-                Logging.Log(this, exc.StackTrace, LoggingType.Exception);
+                Logging.Log(this, exc.StackTrace, LoggingType.ExceptionCaught);
             }
         }
         #endregion

@@ -495,7 +495,7 @@ namespace Brivelin.CyCore.V2D
                 perpendicularPoint = line.PerpendicularPoint(point);
             }
             catch (Exception e) {
-                Logging.Log(this, StringKeys.LINEDOESNOTEXIST, e, LoggingType.Exception);
+                Logging.Log(this, StringKeys.LINEDOESNOTEXIST, e, LoggingType.ExceptionCaught);
                 return false;
             }
 
@@ -658,7 +658,7 @@ namespace Brivelin.CyCore.V2D
             }
             catch (Exception exc) {
                 // Any failure is logged and yields no pen, which callers skip.
-                Logging.Log(null, exc.StackTrace, LoggingType.Exception);
+                Logging.Log(null, exc.StackTrace, LoggingType.ExceptionCaught);
                 return null;
             }
         }

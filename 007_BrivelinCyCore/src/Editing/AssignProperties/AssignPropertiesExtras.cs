@@ -368,7 +368,7 @@ namespace Brivelin.CyCore.Editing.AssignProperties
 			// Setting the controls below raises ValueChanged and FoilSelectionChanged, which call
 			// back into this method; the flag blocks that reentry.
 			if(updatingDialogData)
-				return UpdateDialogDataResult.None;
+				return UpdateDialogDataResult.NoOperation;
 
 			var data = Data as ChooseTargetData;
 			if(null == data)
@@ -380,12 +380,12 @@ namespace Brivelin.CyCore.Editing.AssignProperties
 				// The option set item values are 0 to 3 and match the ChooseTargetType numbering,
 				// so the cast relies on that order.
 				data.TargetType = (ChooseTargetData.ChooseTargetType) ultraOptionSet.Value;
-				result = UpdateDialogDataResult.DataUpdated;
+				result = UpdateDialogDataResult.DataValidated;
 			}
 			else {
 				this.foilSelectionListBox.FoilSelection = data.FoilSelection;
 				ultraOptionSet.Value = (int)data.TargetType;
-				result = UpdateDialogDataResult.ControlsUpdated;
+				result = UpdateDialogDataResult.DialogUpdated;
 			}
 			updatingDialogData = false;
 

@@ -48,11 +48,11 @@ namespace Brivelin.CyCore.Editing.Wizards
         {
             // We should not update our own inconsistent state here.
             if(updatingDialogData)
-                return UpdateDialogDataResult.Unknown;
+                return UpdateDialogDataResult.NoOperation;
 
             ChooseScopeData dlgChooseScope = Data as ChooseScopeData;
             if(dlgChooseScope == null)
-                return UpdateDialogDataResult.NotUpdated;
+                return UpdateDialogDataResult.NoOperation;
 
             updatingDialogData = true;
 
@@ -62,7 +62,7 @@ namespace Brivelin.CyCore.Editing.Wizards
                 // The option values 0, 1 and 2 are cast straight to the enum, so the item order
                 // must match ActiveFoil, AllFoils and ChosenFoils.
                 dlgChooseScope.ScopeType = (ChooseScopeData.ChooseScopeType)usopScope.Value;
-                result = UpdateDialogDataResult.DataToDialog;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -70,7 +70,7 @@ namespace Brivelin.CyCore.Editing.Wizards
                 // data without a separate copy-back.
                 fsLbxFoils.FoilSelection = dlgChooseScope.FoilSelection;
                 usopScope.Value = (int)dlgChooseScope.ScopeType;
-                result = UpdateDialogDataResult.DialogToData;
+                result = UpdateDialogDataResult.DataValidated;
             }
 
             // The foil list is enabled only for ChosenFoils, and this is re-evaluated after either

@@ -57,11 +57,11 @@ namespace Brivelin.CyCore.Editing.Wizards
         {
             // We should not update our own inconsistent state here.
             if(updatingDialogData)
-                return UpdateDialogDataResult.Unknown;
+                return UpdateDialogDataResult.NoOperation;
 
             // Only if our dialog data is valid.
             if(!(Data is ChooseTypeData))
-                return UpdateDialogDataResult.NotUpdated;
+                return UpdateDialogDataResult.NoOperation;
 
             updatingDialogData = true;
 
@@ -70,11 +70,11 @@ namespace Brivelin.CyCore.Editing.Wizards
             // list. Only the direction is reported.
             if(updateDialogData)
             {
-                result = UpdateDialogDataResult.DataToDialog;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
-                result = UpdateDialogDataResult.DialogToData;
+                result = UpdateDialogDataResult.DataValidated;
             }
 
             updatingDialogData = false;

@@ -589,7 +589,7 @@ namespace Brivelin.CyCore.Tools.MultiCopy
             resources.ApplyResources(this.m_numericIncreaseDistance, "m_numericIncreaseDistance");
             this.m_numericIncreaseDistance.Name = "m_numericIncreaseDistance";
             this.m_numericIncreaseDistance.Value = 1;
-            this.m_numericIncreaseDistance.ValueType = Brivelin.CyGUI.Controls.NumericValueType.kNumericLength;
+            this.m_numericIncreaseDistance.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             this.m_numericIncreaseDistance.ValueChanging += new System.EventHandler(this.OnIncreaseDistanceValueChanging);
             this.m_numericIncreaseDistance.ValueChanged += new System.EventHandler(this.OnIncreaseDistanceValueChanged);
             // 
@@ -599,7 +599,7 @@ namespace Brivelin.CyCore.Tools.MultiCopy
             resources.ApplyResources(this.m_numericDistance, "m_numericDistance");
             this.m_numericDistance.Name = "m_numericDistance";
             this.m_numericDistance.Value = 1;
-            this.m_numericDistance.ValueType = Brivelin.CyGUI.Controls.NumericValueType.kNumericLength;
+            this.m_numericDistance.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             this.m_numericDistance.ValueChanging += new System.EventHandler(this.OnDistanceValueChanging);
             this.m_numericDistance.ValueChanged += new System.EventHandler(this.OnDistanceValueChanged);
             // 
@@ -639,7 +639,7 @@ namespace Brivelin.CyCore.Tools.MultiCopy
             this.m_numericIncreaseAngle.MinValue = -6.283185307179586;
             this.m_numericIncreaseAngle.Name = "m_numericIncreaseAngle";
             this.m_numericIncreaseAngle.Value = 1;
-            this.m_numericIncreaseAngle.ValueType = Brivelin.CyGUI.Controls.NumericValueType.kNumericAngle;
+            this.m_numericIncreaseAngle.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Angle;
             this.m_numericIncreaseAngle.ValueChanging += new System.EventHandler(this.OnIncreaseAngleValueChanging);
             this.m_numericIncreaseAngle.ValueChanged += new System.EventHandler(this.OnIncreaseAngleValueChanged);
             // 
@@ -697,7 +697,7 @@ namespace Brivelin.CyCore.Tools.MultiCopy
             this.m_numericAngle.MinValue = -6.283185307179586;
             this.m_numericAngle.Name = "m_numericAngle";
             this.m_numericAngle.Value = 1;
-            this.m_numericAngle.ValueType = Brivelin.CyGUI.Controls.NumericValueType.kNumericAngle;
+            this.m_numericAngle.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Angle;
             this.m_numericAngle.ValueChanging += new System.EventHandler(this.OnAngleValueChanging);
             this.m_numericAngle.ValueChanged += new System.EventHandler(this.OnAngleValueChanged);
             // 

@@ -21,14 +21,14 @@ namespace Brivelin.CyCore.Tools.MultiSelection
 			bool R;
 			// tool.T is overwritten per item below and must be restored before returning.
 			Brivelin.CyMath.Vector3 pointSaved =
-				new Brivelin.CyMath.Vector3(tool.T);
+				new Brivelin.CyMath.Vector3(tool.LastCurrentPoint);
 			
 			// With one item and no reference point, the constrained result is written back into
 			// point and true is returned; with several items, point is left unchanged and false is
 			// returned.
 			if (_modificationList.Count == 1)
 			{
-				tool.T.CopyValuesFrom(_modificationList[0].LastCurrentPoint);
+				tool.LastCurrentPoint.CopyValuesFrom(_modificationList[0].LastCurrentPoint);
 				
 				if (multiSelectionTool != null &&
 					multiSelectionTool.WithReferencePoint)
@@ -45,7 +45,7 @@ namespace Brivelin.CyCore.Tools.MultiSelection
 						point);
 					// Restored before the item's stack runs, so that stack sees the tool's own T
 					// here, unlike the reference-point and multi-item paths.
-					tool.T.CopyValuesFrom(pointSaved);
+					tool.LastCurrentPoint.CopyValuesFrom(pointSaved);
 					
 					if (_modificationList[0].ToolConstraintStack.ConstrainPoint(
 						tool, ref point))
@@ -64,7 +64,7 @@ namespace Brivelin.CyCore.Tools.MultiSelection
 				foreach (MultiSelectionModification modification
 					in _modificationList)
 				{
-					tool.T.CopyValuesFrom(modification.LastCurrentPoint);
+					tool.LastCurrentPoint.CopyValuesFrom(modification.LastCurrentPoint);
 					
 					ConstrainPoint(
 						multiSelectionTool,
@@ -74,7 +74,7 @@ namespace Brivelin.CyCore.Tools.MultiSelection
 				R = false;
 			}
 			
-			tool.T.CopyValuesFrom(pointSaved);
+			tool.LastCurrentPoint.CopyValuesFrom(pointSaved);
 			
 			return (R);
 		}

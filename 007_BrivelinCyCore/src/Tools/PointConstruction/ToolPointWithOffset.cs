@@ -52,7 +52,7 @@ namespace Brivelin.CyCore.Tools.PointConstruction
                 double distance = startPoint.GetDistanceTo(currentPoint);
                 EditValueDialog dialog = new EditValueDialog(distance);
                  dialog.Title = ResourceHelper.GetString(CyCore.CoreStringNames.TOOLBOINTWITHOFFSET);
-                dialog.ValueType = CyGUI.Controls.NumericValueType.kNumericLength;
+                dialog.ValueType = CyGUI.Controls.NumericValueType.Length;
 
                 if (dialog.ShowDialog(form) == DialogResult.OK)
                 {
