@@ -12,6 +12,7 @@ namespace Brivelin.CyCore.Sections
 	using Brivelin.CyMath.Geo3D;
 	using Brivelin.PrilaZo;
 	using Brivelin.CyCore.Tools;
+	using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 
 
 	public class ToolStraightSection : Brivelin.CyCore.Tools.ToolRectangle
@@ -69,7 +70,7 @@ namespace Brivelin.CyCore.Sections
 				}
 				catch (Exception e)
 				{
-					Logging.Log(this, UA.L(16133), e, LoggingType.Exception);
+					Logging.Log(this, UA.L(16133), e, LoggingType.ExceptionCaught);
 				}
 				finally
 				{
@@ -159,7 +160,7 @@ namespace Brivelin.CyCore.Sections
 			}
 			catch (Exception e)
 			{
-				Logging.Log(null, UA.L(16290), e, LoggingType.Exception);
+				Logging.Log(null, UA.L(16290), e, LoggingType.ExceptionCaught);
 			}
 		}
 

@@ -11,6 +11,7 @@ namespace Brivelin.CyCore.Tools
     using Brivelin.MeltaBex.Public;
     using Brivelin.MeltaBex.SceneGraph;
     using System;
+    using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 
     /// <summary>
     /// Moves the selected objects by one shared translation, each object's end point limited by its
@@ -139,7 +140,7 @@ namespace Brivelin.CyCore.Tools
                                 {
                                     while (enumerator3.MoveNext())
                                     {
-                                        Vector3 worldPoint = ep.M(enumerator3.Current);
+                                        Vector3 worldPoint = ep.ViewManCtoWorldC(enumerator3.Current);
                                         box4.AddPoint(worldPoint.x, worldPoint.y, worldPoint.z);
                                     }
                                 }

@@ -368,7 +368,7 @@ namespace Brivelin.CyCore.Editing.AssignProperties
 			// Setting the controls below raises ValueChanged and FoilSelectionChanged, which call
 			// back into this method; the flag blocks that reentry.
 			if(updatingDialogData)
-				return UpdateDialogDataResult.None;
+				return UpdateDialogDataResult.NoOperation;
 
 			var data = Data as ChooseTargetData;
 			if(null == data)
@@ -380,12 +380,12 @@ namespace Brivelin.CyCore.Editing.AssignProperties
 				// The option set item values are 0 to 3 and match the ChooseTargetType numbering,
 				// so the cast relies on that order.
 				data.TargetType = (ChooseTargetData.ChooseTargetType) ultraOptionSet.Value;
-				result = UpdateDialogDataResult.DataUpdated;
+				result = UpdateDialogDataResult.DataValidated;
 			}
 			else {
 				this.foilSelectionListBox.FoilSelection = data.FoilSelection;
 				ultraOptionSet.Value = (int)data.TargetType;
-				result = UpdateDialogDataResult.ControlsUpdated;
+				result = UpdateDialogDataResult.DialogUpdated;
 			}
 			updatingDialogData = false;
 
@@ -408,9 +408,9 @@ namespace Brivelin.CyCore.Editing.AssignProperties
 					if(false == data.CollectTargetObjects()) {
 						string moreInfo;
 						if(data.TargetType == ChooseTargetData.ChooseTargetType.SelectObjects)
-							moreInfo = CyUtil.Base.ResourceHelper.GetString("CyCore_ChooseTargetPage_NoTargetsInRegionMessage");
+							moreInfo = Brivelin.PrilaZo.ResourceHelper.GetString("CyCore_ChooseTargetPage_NoTargetsInRegionMessage");
 						else
-							moreInfo = CyUtil.Base.ResourceHelper.GetString("CyCore_ChooseTargetPage_NoTargetsMessage");
+							moreInfo = Brivelin.PrilaZo.ResourceHelper.GetString("CyCore_ChooseTargetPage_NoTargetsMessage");
 						var answer = System.Windows.Forms.MessageBox.Show(moreInfo, ParentForm.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning);
 						data.Validated = false;
 					}
@@ -636,7 +636,7 @@ namespace Brivelin.CyCore.Editing.AssignProperties
 
 		public override void SetStatusbarText()
 		{
-			Brivelin.CyCore.Application.StatusbarText = String.Format("CyCore_History_SingleObjLocator_StatusInfo", CyUtil.Base.ResourceHelper.GetString("CyCore_Locator_Cursor"), CyUtil.Base.ResourceHelper.GetString("CyCore_Locator_LMBinfo"));
+			Brivelin.CyCore.Application.StatusbarText = String.Format("CyCore_History_SingleObjLocator_StatusInfo", Brivelin.PrilaZo.ResourceHelper.GetString("CyCore_Locator_Cursor"), Brivelin.PrilaZo.ResourceHelper.GetString("CyCore_Locator_LMBinfo"));
 		}
 
 		public override void OnActivate()

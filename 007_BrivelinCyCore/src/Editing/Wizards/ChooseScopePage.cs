@@ -48,11 +48,11 @@ namespace Brivelin.CyCore.Editing.Wizards
         {
             // We should not update our own inconsistent state here.
             if(updatingDialogData)
-                return UpdateDialogDataResult.Unknown;
+                return UpdateDialogDataResult.NoOperation;
 
             ChooseScopeData dlgChooseScope = Data as ChooseScopeData;
             if(dlgChooseScope == null)
-                return UpdateDialogDataResult.NotUpdated;
+                return UpdateDialogDataResult.NoOperation;
 
             updatingDialogData = true;
 
@@ -62,7 +62,7 @@ namespace Brivelin.CyCore.Editing.Wizards
                 // The option values 0, 1 and 2 are cast straight to the enum, so the item order
                 // must match ActiveFoil, AllFoils and ChosenFoils.
                 dlgChooseScope.ScopeType = (ChooseScopeData.ChooseScopeType)usopScope.Value;
-                result = UpdateDialogDataResult.DataToDialog;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -70,7 +70,7 @@ namespace Brivelin.CyCore.Editing.Wizards
                 // data without a separate copy-back.
                 fsLbxFoils.FoilSelection = dlgChooseScope.FoilSelection;
                 usopScope.Value = (int)dlgChooseScope.ScopeType;
-                result = UpdateDialogDataResult.DialogToData;
+                result = UpdateDialogDataResult.DataValidated;
             }
 
             // The foil list is enabled only for ChosenFoils, and this is re-evaluated after either
@@ -136,7 +136,7 @@ namespace Brivelin.CyCore.Editing.Wizards
             Infragistics.Win.ValueListItem valueListItem3 = new Infragistics.Win.ValueListItem();
             this.label1 = new System.Windows.Forms.Label();
             this.usopScope = new Infragistics.Win.UltraWinEditors.UltraOptionSet();
-            this.fsLbxFoils = new Brivelin.CyCore.Editing.FoilSelectionListBox();
+            this.fsLbxFoils = new Brivelin.CyCore.FoilSelectionListBox();
             ((System.ComponentModel.ISupportInitialize)(this.usopScope)).BeginInit();
             this.SuspendLayout();
             // 
@@ -187,7 +187,7 @@ namespace Brivelin.CyCore.Editing.Wizards
         private System.ComponentModel.IContainer components = null;
         private System.Windows.Forms.Label label1;
         private Infragistics.Win.UltraWinEditors.UltraOptionSet usopScope;
-        private Brivelin.CyCore.Editing.FoilSelectionListBox fsLbxFoils;
+        private Brivelin.CyCore.FoilSelectionListBox fsLbxFoils;
         #endregion
     }
 }
