@@ -80,21 +80,21 @@ namespace Brivelin.CyCore.Measurement
             this.lineProps = new LineProperties();
             this.lineProps.LineColor = Color.Black;
             this.lineProps.PenStyle = Brivelin.CyGUI.Drawing.PenStyle.Solid;
-            this.lineProps.LineStyle = Brivelin.CyGUI.Drawing.LineStyle.Continous;
+            this.lineProps.LineStyle = Brivelin.CyGUI.Drawing.LineStyle.Solid;
             this.lineProps.Width = 0.18f;
 
             this.guideLength = 0.15;
             this.guideLineProps = new LineProperties();
             this.guideLineProps.LineColor = Color.Black;
             this.guideLineProps.PenStyle = Brivelin.CyGUI.Drawing.PenStyle.Solid;
-            this.guideLineProps.LineStyle = Brivelin.CyGUI.Drawing.LineStyle.Continous;
+            this.guideLineProps.LineStyle = Brivelin.CyGUI.Drawing.LineStyle.Solid;
             this.guideLineProps.Width = 0.18f;
 
             this.marginLength = 0.05;
             this.marginLineProps = new LineProperties();
             this.marginLineProps.LineColor = Color.Black;
             this.marginLineProps.PenStyle = Brivelin.CyGUI.Drawing.PenStyle.Solid;
-            this.marginLineProps.LineStyle = Brivelin.CyGUI.Drawing.LineStyle.Continous;
+            this.marginLineProps.LineStyle = Brivelin.CyGUI.Drawing.LineStyle.Solid;
             this.marginLineProps.Width = 0.25f;
 
             this.sectionGuideLineProps = new LineProperties();
@@ -690,7 +690,7 @@ namespace Brivelin.CyCore.Measurement
             {
                 this.lineProps.LineColor = Color.Black;
                 this.lineProps.PenStyle = Brivelin.CyGUI.Drawing.PenStyle.Solid;
-                this.lineProps.LineStyle = Brivelin.CyGUI.Drawing.LineStyle.Continous;
+                this.lineProps.LineStyle = Brivelin.CyGUI.Drawing.LineStyle.Solid;
                 this.lineProps.Width = 0.25f;
             }
             
@@ -709,7 +709,7 @@ namespace Brivelin.CyCore.Measurement
             {
                 this.guideLineProps.LineColor = Color.Black;
                 this.guideLineProps.PenStyle = Brivelin.CyGUI.Drawing.PenStyle.Solid;
-                this.guideLineProps.LineStyle = Brivelin.CyGUI.Drawing.LineStyle.Continous;
+                this.guideLineProps.LineStyle = Brivelin.CyGUI.Drawing.LineStyle.Solid;
                 this.guideLineProps.Width = 0.25f;
             }
 
@@ -728,7 +728,7 @@ namespace Brivelin.CyCore.Measurement
             {
                 this.marginLineProps.LineColor = Color.Black;
                 this.marginLineProps.PenStyle = Brivelin.CyGUI.Drawing.PenStyle.Solid;
-                this.marginLineProps.LineStyle = Brivelin.CyGUI.Drawing.LineStyle.Continous;
+                this.marginLineProps.LineStyle = Brivelin.CyGUI.Drawing.LineStyle.Solid;
                 this.marginLineProps.Width = 0.25f;
             }
 
@@ -788,7 +788,7 @@ namespace Brivelin.CyCore.Measurement
 			if( !this.sectionGuideLineProps.ReadDefaults(eventArgs))
 			{
 				this.sectionGuideLineProps.LineColor = Color.Black;
-				this.sectionGuideLineProps.LineStyle = LineStyle.Continous;
+				this.sectionGuideLineProps.LineStyle = LineStyle.Solid;
 				this.sectionGuideLineProps.PenStyle = PenStyle.Solid;
 				this.sectionGuideLineProps.Width = 0.25f;
 			}

@@ -282,12 +282,12 @@ namespace Brivelin.CyCore.Text
                         if (props.TextData.VAlign == VAlignment.Top)
                         {
                             // From middle to top: half the height up.
-                            if (anchorPointChange.VAlign == VAlignment.Middle)      // from middle to top
+                            if (anchorPointChange.VAlign == VAlignment.Center)      // from middle to top
                                 yOffset = 0.5 * height;
                             else if (anchorPointChange.VAlign == VAlignment.Bottom)  // from bottom to top
                                 yOffset = 1 * height;
                         }
-                        else if (props.TextData.VAlign == VAlignment.Middle)
+                        else if (props.TextData.VAlign == VAlignment.Center)
                         {
                             // From top to middle: half the height down.
                             if (anchorPointChange.VAlign == VAlignment.Top)        // from top to middle
@@ -300,7 +300,7 @@ namespace Brivelin.CyCore.Text
                             // From top to bottom: a full height down.
                             if (anchorPointChange.VAlign == VAlignment.Top)        // from top to bottom
                                 yOffset = -1 * height;
-                            else if (anchorPointChange.VAlign == VAlignment.Middle)  // from middle to bottom
+                            else if (anchorPointChange.VAlign == VAlignment.Center)  // from middle to bottom
                                 yOffset = -0.5 * height;
                         }
                     }
@@ -408,7 +408,7 @@ namespace Brivelin.CyCore.Text
                     else if (textProps.TextData.HAlign == HAlignment.Right)
                         poly.Translate (-bBox.Width, 0);
                     // Shifts the box so the anchor sits at the chosen vertical alignment.
-                    if (textProps.TextData.VAlign == VAlignment.Middle)
+                    if (textProps.TextData.VAlign == VAlignment.Center)
                         poly.Translate ( 0, 0.5 * bBox.Height );
                     else if ( textProps.TextData.VAlign == VAlignment.Bottom )
                         poly.Translate ( 0, bBox.Height );

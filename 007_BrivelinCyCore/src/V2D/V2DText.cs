@@ -440,7 +440,7 @@ namespace Brivelin.CyCore.V2D
 
 			StringFormat sF = new StringFormat();
 			sF.Alignment = StringAlignment.Near;
-			if (hAlign == CyGUI.Drawing.HAlignment.Centre)
+			if (hAlign == CyGUI.Drawing.HAlignment.Center)
 			{
 				sF.Alignment = StringAlignment.Center;
 			}
@@ -449,7 +449,7 @@ namespace Brivelin.CyCore.V2D
 				sF.Alignment = StringAlignment.Far;
 			}
 			sF.LineAlignment = StringAlignment.Near;
-			if (vAlign == CyGUI.Drawing.VAlignment.Middle)
+			if (vAlign == CyGUI.Drawing.VAlignment.Center)
 			{
 				sF.LineAlignment = StringAlignment.Center;
 			}
@@ -1002,7 +1002,7 @@ namespace Brivelin.CyCore.V2D
 
 			// align the box
 			BBox2 bBox = polyRect.GetBBox();
-			if (hAlign == HAlignment.Centre)
+			if (hAlign == HAlignment.Center)
 			{
 				polyRect.Translate(-bBox.Width * 0.5, 0);
 			}
@@ -1010,7 +1010,7 @@ namespace Brivelin.CyCore.V2D
 			{
 				polyRect.Translate(-bBox.Width, 0);
 			}
-			if (vAlign == VAlignment.Middle)
+			if (vAlign == VAlignment.Center)
 			{
 				polyRect.Translate(0, bBox.Height * 0.5);
 			}
