@@ -1,5 +1,5 @@
-// Stand-in for Infragistics.Win.UltraWinEditors (check box, text box, option set, font name box) and the value
-// list items they show: real Windows Forms controls, only the members the callers use.
+// Stand-in for Infragistics.Win.UltraWinEditors (check box, text box, option set, font name box, combo and time zone
+// editors) and the value list items they show: real Windows Forms controls, only the members the callers use.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -20,7 +20,18 @@ namespace Infragistics.Win
         public object DataValue { get; set; }
         public string DisplayText { get; set; }
         public string ForceApplyResources { get; set; }
+        /// <summary>The look of the item; its Image (an image list index or an Image) is drawn before the text.</summary>
+        public Appearance Appearance { get; set; }
         public override string ToString() { return DisplayText ?? Convert.ToString(DataValue); }
+    }
+
+    /// <summary>A time zone of the system, shown by its display name.</summary>
+    public class TimeZoneInfo
+    {
+        private readonly System.TimeZoneInfo zone;
+        public TimeZoneInfo(System.TimeZoneInfo zone) { this.zone = zone; }
+        public TimeSpan UtcOffset { get { return zone.BaseUtcOffset; } }
+        public override string ToString() { return zone.DisplayName; }
     }
 }
 
@@ -130,6 +141,69 @@ namespace Infragistics.Win.UltraWinEditors
                 y += rb.PreferredSize.Height + ItemSpacingVertical;
             }
             ResumeLayout();
+        }
+    }
+
+    /// <summary>The items of a combo editor, typed as value list items.</summary>
+    public class ComboEditorItems : System.Collections.IEnumerable
+    {
+        private readonly ComboBox.ObjectCollection items;
+        internal ComboEditorItems(ComboBox owner) { items = owner.Items; }
+        public int Count { get { return items.Count; } }
+        public ValueListItem this[int index] { get { return (ValueListItem)items[index]; } }
+        public void Add(ValueListItem item) { items.Add(item); }
+        public void AddRange(ValueListItem[] range) { items.AddRange(range); }
+        public void Clear() { items.Clear(); }
+        public System.Collections.IEnumerator GetEnumerator() { return items.GetEnumerator(); }
+    }
+
+    /// <summary>A combo box of value list items, each drawn with its appearance image (from ImageList) before its text.</summary>
+    public class UltraComboEditor : ComboBox, System.ComponentModel.ISupportInitialize
+    {
+        public UltraComboEditor() { Items = new ComboEditorItems(this); DrawMode = DrawMode.OwnerDrawFixed; }
+        public void BeginInit() { }
+        public void EndInit() { }
+        public new ComboEditorItems Items { get; }
+        public ImageList ImageList { get; set; }
+        public Color ImageTransparentColor { get; set; }
+        public new DropDownStyle DropDownStyle
+        {
+            get { return base.DropDownStyle == ComboBoxStyle.DropDownList ? Infragistics.Win.DropDownStyle.DropDownList : Infragistics.Win.DropDownStyle.DropDown; }
+            set { base.DropDownStyle = value == Infragistics.Win.DropDownStyle.DropDownList ? ComboBoxStyle.DropDownList : ComboBoxStyle.DropDown; }
+        }
+        protected override void OnDrawItem(DrawItemEventArgs e)
+        {
+            e.DrawBackground();
+            if (e.Index < 0 || e.Index >= base.Items.Count) return;
+            object item = base.Items[e.Index];
+            int x = e.Bounds.Left;
+            Appearance a = item is ValueListItem v ? v.Appearance : null;
+            Image image = a == null ? null : a.Image as Image;
+            if (image == null && a != null && a.Image is int i && ImageList != null && i >= 0 && i < ImageList.Images.Count) image = ImageList.Images[i];
+            if (image != null)
+            {
+                var bmp = new Bitmap(image);
+                if (!ImageTransparentColor.IsEmpty) bmp.MakeTransparent(ImageTransparentColor);
+                e.Graphics.DrawImage(bmp, x, e.Bounds.Top, e.Bounds.Height, e.Bounds.Height);
+                bmp.Dispose();
+                x += e.Bounds.Height + 2;
+            }
+            TextRenderer.DrawText(e.Graphics, Convert.ToString(item), e.Font, new Point(x, e.Bounds.Top), e.ForeColor);
+            e.DrawFocusRectangle();
+        }
+    }
+
+    /// <summary>A combo editor filled with the system's time zones; each item's value is a TimeZoneInfo.</summary>
+    public class UltraTimeZoneEditor : UltraComboEditor
+    {
+        public UltraTimeZoneEditor()
+        {
+            DropDownStyle = Infragistics.Win.DropDownStyle.DropDownList;
+            foreach (System.TimeZoneInfo z in System.TimeZoneInfo.GetSystemTimeZones())
+            {
+                var info = new Infragistics.Win.TimeZoneInfo(z);
+                Items.Add(new ValueListItem(info, info.ToString()));
+            }
         }
     }
 }

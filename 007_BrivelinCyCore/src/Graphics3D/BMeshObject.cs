@@ -1156,28 +1156,28 @@ namespace Brivelin.CyCore.Graphics3D
 					// lies inside the halfspace represented by the detail, because the box
 					// could lie complete outside (in some dimensions)!
 					Util.PlaneSide side = current.GetPlaneSide(A);
-					if (side != Util.PlaneSide.INSIDE && side != Util.PlaneSide.ON_PLANE)
+					if (side != Util.PlaneSide.Positive && side != Util.PlaneSide.Coplanar)
 					{
 						side = current.GetPlaneSide(B);
-						if (side != Util.PlaneSide.INSIDE && side != Util.PlaneSide.ON_PLANE)
+						if (side != Util.PlaneSide.Positive && side != Util.PlaneSide.Coplanar)
 						{
 							side = current.GetPlaneSide(C);
-							if (side != Util.PlaneSide.INSIDE && side != Util.PlaneSide.ON_PLANE)
+							if (side != Util.PlaneSide.Positive && side != Util.PlaneSide.Coplanar)
 							{
 								side = current.GetPlaneSide(D);
-								if (side != Util.PlaneSide.INSIDE && side != Util.PlaneSide.ON_PLANE)
+								if (side != Util.PlaneSide.Positive && side != Util.PlaneSide.Coplanar)
 								{
 									side = current.GetPlaneSide(E);
-									if (side != Util.PlaneSide.INSIDE && side != Util.PlaneSide.ON_PLANE)
+									if (side != Util.PlaneSide.Positive && side != Util.PlaneSide.Coplanar)
 									{
 										side = current.GetPlaneSide(F);
-										if (side != Util.PlaneSide.INSIDE && side != Util.PlaneSide.ON_PLANE)
+										if (side != Util.PlaneSide.Positive && side != Util.PlaneSide.Coplanar)
 										{
 											side = current.GetPlaneSide(G);
-											if (side != Util.PlaneSide.INSIDE && side != Util.PlaneSide.ON_PLANE)
+											if (side != Util.PlaneSide.Positive && side != Util.PlaneSide.Coplanar)
 											{
 												side = current.GetPlaneSide(H);
-												if (side != Util.PlaneSide.INSIDE && side != Util.PlaneSide.ON_PLANE)
+												if (side != Util.PlaneSide.Positive && side != Util.PlaneSide.Coplanar)
 												{
 													return false;
 												}

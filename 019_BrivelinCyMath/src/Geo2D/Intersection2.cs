@@ -32,7 +32,17 @@ namespace Brivelin.CyMath.Geo2D
 			/// <summary>
 			/// The intersection is only inside the second line.
 			/// </summary>
-			InsideLine2 = 4
+			InsideLine2 = 4,
+			/// <summary>
+			/// The intersection point lies within both segments (InsideBoth).
+			/// </summary>
+			TwoSegmentsAreIntersectionPoint = InsideBoth,
+			/// <summary>
+			/// The first line, taken as a ray, reaches the second segment. The types here tell only
+			/// segments apart, and a ray that reaches the segment from within its own segment
+			/// meets it within both (InsideBoth).
+			/// </summary>
+			RayAReachesSegmentB = InsideBoth
 		};
 
 		/// <summary>

@@ -17,7 +17,9 @@ namespace Brivelin.CyMath.Geo2D
 			Outside = 1,
 			InsideBoth,
 			InsideObject,
-			InsideSubject
+			InsideSubject,
+			/// <summary>The intersection lies within both lines (InsideBoth).</summary>
+			LinesIntersect = InsideBoth
 		}
 
 		public Vector2 p1;

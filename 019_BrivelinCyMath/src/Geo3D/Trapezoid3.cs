@@ -66,6 +66,25 @@ namespace Brivelin.CyMath.Geo3D
             p4.Transform(matrix);
         }
 
+        /// <summary>
+        /// A copy of one edge of the parallel pair, as Trapezoid2.GetParallelEdge: true gives the
+        /// first edge of the pair, false the second; a zero-length line when no opposite edges
+        /// are parallel, and the second pair wins when both pairs are.
+        /// </summary>
+        public Line3 GetParallelEdge(bool firstFound)
+        {
+            Line3 edge = new Line3();
+            Line3 l1 = new Line3(new Vector3(p1), new Vector3(p2));
+            Line3 l2 = new Line3(new Vector3(p3), new Vector3(p4));
+            if (Vector3.Collinear(Vector3.zeroVector, (p2 - p1).Normalized(), (p4 - p3).Normalized()))
+                edge = firstFound ? l1 : l2;
+            Line3 l3 = new Line3(new Vector3(p2), new Vector3(p3));
+            Line3 l4 = new Line3(new Vector3(p4), new Vector3(p1));
+            if (Vector3.Collinear(Vector3.zeroVector, (p3 - p2).Normalized(), (p1 - p4).Normalized()))
+                edge = firstFound ? l3 : l4;
+            return edge;
+        }
+
         public Poly3 CreatePolygon()
         {
             Poly3 p = new Poly3();

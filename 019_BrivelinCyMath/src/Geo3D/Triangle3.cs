@@ -142,6 +142,19 @@ namespace Brivelin.CyMath.Geo3D
         }
 
         /// <summary>
+        /// The corner (1..3) with a right angle, 0 if the triangle has none.
+        /// </summary>
+        public int GetRightAnglePointIndex()
+        {
+            for (int i = 1; i <= 3; i++)
+            {
+                if (Util.NearEqual(GetAngleAt(i), Math.PI / 2.0))
+                    return i;
+            }
+            return 0;
+        }
+
+        /// <summary>
         /// The first corner (1..3) near equal to no point of the other triangle, 0 if none.
         /// </summary>
         private int UnsharedCorner(Triangle3 other)
