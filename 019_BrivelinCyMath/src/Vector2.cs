@@ -96,6 +96,44 @@ namespace Brivelin.CyMath
         public double Length
         {
             get { return Math.Sqrt(x * x + y * y); }
+            set
+            {
+                // As Vector3.Length: a near-matching length leaves the vector as it is, a zero
+                // vector cannot be scaled, a negative value reverses the direction.
+                double lengthSqr = this.LengthSquared;
+                if (value >= 0.0 && Math.Abs(lengthSqr - value * value) < 1.0000000000000002e-10)
+                    return;
+                if (lengthSqr <= 1.0000000000000002e-10)
+                    throw new System.InvalidOperationException("Cannot change the length of a zero-length vector.");
+                double scale = value / Math.Sqrt(lengthSqr);
+                x *= scale;
+                y *= scale;
+            }
+        }
+
+        /// <summary>
+        /// x at index 0, y at index 1, as the Vector3 indexer.
+        /// </summary>
+        public double this[int index]
+        {
+            get
+            {
+                switch (index)
+                {
+                    case 0: return x;
+                    case 1: return y;
+                    default: throw new Brivelin.PrilaZo.BaseArgumentOutOfRangeException("index", index, "The index must be 0 or 1.");
+                }
+            }
+            set
+            {
+                switch (index)
+                {
+                    case 0: x = value; break;
+                    case 1: y = value; break;
+                    default: throw new Brivelin.PrilaZo.BaseArgumentOutOfRangeException("index", index, "The index must be 0 or 1.");
+                }
+            }
         }
 
         public double LengthSquared

@@ -109,7 +109,7 @@ namespace Brivelin.CyCore.Cursors
 
                                 // Draw this only if the equal linePix is not already contained
                                 bool equals = false;
-                                ILinePixEnumerator ptsEnumerator = linePixList.GetEnumerator();
+                                var ptsEnumerator = linePixList.GetEnumerator();
                                 while (ptsEnumerator.MoveNext())
                                 {
                                     equals = ptsEnumerator.Current.Equals(linePix);
@@ -121,7 +121,7 @@ namespace Brivelin.CyCore.Cursors
                             }
 
                             // Draw all objects
-                            ILinePixEnumerator linePixEnum = linePixList.GetEnumerator();
+                            var linePixEnum = linePixList.GetEnumerator();
                             while (linePixEnum.MoveNext())
                             {
                                 LinePix linePix = linePixEnum.Current;

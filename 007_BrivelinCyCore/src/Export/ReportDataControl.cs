@@ -46,9 +46,9 @@ namespace Brivelin.CyCore.Export
 		{
 			if (rptData == null)
 				return;
-			CyOpenFileDialog fileDlg = new CyOpenFileDialog(CyFileType.Template, IOManager.IORegistry[CyFileType.Template].Loaders);
+			CyOpenFileDialog fileDlg = new CyOpenFileDialog(CyFileType.ReportTemplate, IOManager.IORegistry[CyFileType.ReportTemplate].Loaders);
 			// Takes the first registered default template path, so at least one must exist.
-			string rootPath = IOManager.IORegistry[CyFileType.Template].DefaultPaths[0].Path;
+			string rootPath = IOManager.IORegistry[CyFileType.ReportTemplate].DefaultPaths[0].Path;
 			fileDlg.InitialFolder = new FileSystemFolder(rootPath);
 			// When the current template exists, its folder and file replace the root folder chosen
 			// above.

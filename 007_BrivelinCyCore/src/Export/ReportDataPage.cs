@@ -128,8 +128,8 @@ namespace Brivelin.CyCore.Export
 
 		private void buttonTemplateSearchClicked(object sender, System.EventArgs e)
 		{
-			CyOpenFileDialog openFileDlg = new CyOpenFileDialog(CyFileType.Template, IOManager.IORegistry[CyFileType.Template].Loaders);
-			string rootPath = IOManager.IORegistry[CyFileType.Template].DefaultPaths[0].Path;
+			CyOpenFileDialog openFileDlg = new CyOpenFileDialog(CyFileType.ReportTemplate, IOManager.IORegistry[CyFileType.ReportTemplate].Loaders);
+			string rootPath = IOManager.IORegistry[CyFileType.ReportTemplate].DefaultPaths[0].Path;
 			openFileDlg.InitialFolder = new FileSystemFolder(rootPath);
 			// Throws if Data is not a ReportData. The dialog result is never used.
 			openFileDlg.InitialFile = (Data as ReportData).TemplateFile;

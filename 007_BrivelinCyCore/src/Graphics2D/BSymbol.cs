@@ -65,7 +65,7 @@ namespace Brivelin.CyCore.Graphics2D
 			{
 				// With no list given, the symbol file itself is the source; the loader is picked
 				// by the file's extension from the 2D symbol registry.
-				IGraphics2DLoader loader = (IOManager.IORegistry[CyFileType.Symbol2D].FindLoaderByExtension(symbolFile) as IGraphics2DLoader);
+				IGraphics2DLoader loader = (IOManager.IORegistry[CyFileType.Graphics2D].FindLoaderByExtension(symbolFile) as IGraphics2DLoader);
 				if( loader == null )
 				{
 					throw new BaseArgumentOutOfRangeException(ResourceHelper.GetString("strInvalidFileLoader"), symbolFile);
@@ -92,7 +92,7 @@ namespace Brivelin.CyCore.Graphics2D
 			// The name is stored relative to the symbol default paths when possible, so a document
 			// keeps working when the symbol library moves; a null or empty result falls back to
 			// the name as given.
-			this.fileName = IOManager.IORegistry[CyFileType.Symbol2D].DefaultPaths.GetRelativePath(symbolFile);
+			this.fileName = IOManager.IORegistry[CyFileType.Graphics2D].DefaultPaths.GetRelativePath(symbolFile);
 			// Copy filename.
 			if(this.fileName == null || this.fileName == string.Empty)
 			{
@@ -436,7 +436,7 @@ namespace Brivelin.CyCore.Graphics2D
         {
             base.OnDeserialization(sender);
 
-            IGraphics2DLoader loader = (IOManager.IORegistry[CyFileType.Symbol2D].FindLoaderByExtension(fileName) as IGraphics2DLoader);
+            IGraphics2DLoader loader = (IOManager.IORegistry[CyFileType.Graphics2D].FindLoaderByExtension(fileName) as IGraphics2DLoader);
             if (loader == null)
             {
                 throw new SerializationException(ResourceHelper.GetString("strCouldNotLoadSymbol2d"));
@@ -447,7 +447,7 @@ namespace Brivelin.CyCore.Graphics2D
             // is used as it is.
             if (PathListItem.IsRelativePath(this.fileName))
             {
-                absolute = IOManager.IORegistry[CyFileType.Symbol2D].DefaultPaths.GetAbsolutePath(this.fileName);
+                absolute = IOManager.IORegistry[CyFileType.Graphics2D].DefaultPaths.GetAbsolutePath(this.fileName);
             }
             else
             {

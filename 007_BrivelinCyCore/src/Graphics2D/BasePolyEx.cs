@@ -357,7 +357,7 @@ namespace Brivelin.CyCore.Graphics2D
 								* Util.Abs(viewMan2D.ViewPlane.Normal.x)
 								/ bbox.Depth;
 
-							foreach(Contour3Ex contour in this.poly.Contours)
+							foreach(Poly3 contour in this.poly.Contours)
 							{
 								contour.Scale(scaleWidth, scaleDepth, scaleY);
 							}
@@ -365,7 +365,7 @@ namespace Brivelin.CyCore.Graphics2D
 					}
 					else
 					{
-						foreach(Contour3Ex contour in this.poly.Contours)
+						foreach(Poly3 contour in this.poly.Contours)
 						{
 							contour.Scale(scaleX, scaleY, 1);
 						}

@@ -56,7 +56,7 @@ namespace Brivelin.CyCore.Graphics2D
 			props.CustomizeText(RenderSettings.PropertyPageLocale.FileTitle, viewName);
 
 			string userPath = 
-				IOManager.IORegistry[CyFileType.IMAGE].DefaultPaths.GetUserPath();
+				IOManager.IORegistry[CyFileType.Image].DefaultPaths.GetUserPath();
 			// The default file goes to the user's image folder as viewName.png.
 			props.FileName = System.IO.Path.Combine(userPath, viewName + ".png");
 

@@ -196,7 +196,7 @@ namespace Brivelin.CyCore.Graphics3D
 			transformation.CopyValuesFrom(visualizationObject.WorldTransform);
 
 			// extract the relative file path from the absolute one
-			fileName = IOManager.IORegistry[CyFileType.CyMesh].DefaultPaths.GetRelativePath(objectFileName);
+			fileName = IOManager.IORegistry[CyFileType.Object].DefaultPaths.GetRelativePath(objectFileName);
 			// If the file is not under a default mesh path, the absolute path is stored instead.
 			if (string.IsNullOrEmpty(fileName))
 			{
@@ -263,7 +263,7 @@ namespace Brivelin.CyCore.Graphics3D
 			}
 			else
 			{
-				fileName = IOManager.IORegistry[CyFileType.CyMesh].DefaultPaths.GetRelativePath(objectFileName);
+				fileName = IOManager.IORegistry[CyFileType.Object].DefaultPaths.GetRelativePath(objectFileName);
 				if (string.IsNullOrEmpty(fileName))
 				{
 					// no relative path - use the full name
@@ -411,16 +411,16 @@ namespace Brivelin.CyCore.Graphics3D
 					// dh = 1.3. ToBackdrop aligns the top of the box instead of the bottom.
 					switch (p.DropMode)
 					{
-						case DropMode.ToBackdrop: // lift to backdrop
+						case DropMode.Ceiling: // lift to backdrop
 							dh = backHeightZ - visualizationObject.WorldBounds.BoxMax.z;
 							break;
-						case DropMode.Hanging: // settle hanging
+						case DropMode.Floor: // settle hanging
 							dh = gridHeightZ - minZ;
 							break;
-						case DropMode.FixedLevel: // place at a fixed height
+						case DropMode.Fixed: // place at a fixed height
 							dh = gridHeightZ + p.HeightFloor - minZ;
 							break;
-						case DropMode.Free: // free placement
+						case DropMode.None: // free placement
 							break;
 					}
 
@@ -465,7 +465,7 @@ namespace Brivelin.CyCore.Graphics3D
 				// Set the drop height.
 				if (Props != null)
 				{
-					if (Props.DropMode == DropMode.ToBackdrop)
+					if (Props.DropMode == DropMode.Ceiling)
 					{
 						origin.z = visualizationObject.WorldBounds.BoxMax.z;
 					}
@@ -492,25 +492,25 @@ namespace Brivelin.CyCore.Graphics3D
 			{
 				switch (p.DropMode)
 				{
-					case DropMode.ToBackdrop:
+					case DropMode.Ceiling:
 						{
 							// move the snap plane to the backdrop
 							ToolConstraintDropLevel xSnapping = new ToolConstraintDropLevel(false);
 							return xSnapping;
 						}
-					case DropMode.FixedLevel:
+					case DropMode.Fixed:
 						{
 							// move the snap plane to the fixed height level
 							ToolConstraintFixedLevel xSnapping = new ToolConstraintFixedLevel(p.HeightFloor);
 							return xSnapping;
 						}
-					case DropMode.Hanging:
+					case DropMode.Floor:
 						{
 							// move the snap plane next to the grid plane
 							ToolConstraintDropLevel xSnapping = new ToolConstraintDropLevel(true);
 							return xSnapping;
 						}
-					case DropMode.Free:
+					case DropMode.None:
 						{
 							// the snap plane don't have to be moved because this is free placement
 							return null;
@@ -560,7 +560,7 @@ namespace Brivelin.CyCore.Graphics3D
 				}
 
 				// recalculate height floor (as replacement on failure)...
-				if (p.DropMode == DropMode.Free)
+				if (p.DropMode == DropMode.None)
 				{
 					p.HeightFloor = minZ - gridHeightZ;
 				}
@@ -594,7 +594,7 @@ namespace Brivelin.CyCore.Graphics3D
 				}
 
 				// recalculate height floor (as replacement on failure)...
-				if (p.DropMode == DropMode.Free)
+				if (p.DropMode == DropMode.None)
 				{
 					p.HeightFloor = minZ - gridHeightZ;
 				}
@@ -877,7 +877,7 @@ namespace Brivelin.CyCore.Graphics3D
 
 			System.Collections.IList pages = AddDialogPages(args);
 
-			args.PageDialog.DataEventHandling = PageEventHandlingType.All;
+			args.PageDialog.DataEventHandling = PageEventHandlingType.AllPages;
 			return pages;
 		}
 
@@ -948,14 +948,14 @@ namespace Brivelin.CyCore.Graphics3D
 					else if (embeddingType == FileEmbeddingType.AutoLinkInternal || embeddingType == FileEmbeddingType.AutoLinkInternalLimit)
 					{
 						// embed only if the object is not in a default path
-						embedded = (IOManager.IORegistry[CyFileType.CyMesh].DefaultPaths.GetAbsolutePath(fileName) == null);
+						embedded = (IOManager.IORegistry[CyFileType.Object].DefaultPaths.GetAbsolutePath(fileName) == null);
 					}
 
 					if (embedded)
 					{
 						// Embedded geometry is always written as ".dae" to match the loader lookup
 						// in the serialization constructor.
-						ISceneNodeWriter writer = IOManager.IORegistry[CyFileType.CyMesh].FindWriterByExtension(".dae") as ISceneNodeWriter;
+						ISceneNodeWriter writer = IOManager.IORegistry[CyFileType.Object].FindWriterByExtension(".dae") as ISceneNodeWriter;
 						if (writer != null)
 						{
 							MemoryStream ms = new MemoryStream();
@@ -1019,7 +1019,7 @@ namespace Brivelin.CyCore.Graphics3D
 				{
 					throw new ObjectFileNotFoundException("strVisualizationObjectNotAvailableDueToErrorTitle", cadMeshFileName);
 				}
-				ISceneNodeLoader loader = IOManager.IORegistry[CyFileType.CyMesh].FindLoaderByExtension(".dae") as ISceneNodeLoader;
+				ISceneNodeLoader loader = IOManager.IORegistry[CyFileType.Object].FindLoaderByExtension(".dae") as ISceneNodeLoader;
 				if (loader == null)
 				{
 					throw new ObjectFileNotFoundException("strVisualizationObjectNotAvailableDueToErrorTitle", cadMeshFileName);

@@ -745,7 +745,7 @@ namespace Brivelin.CyCore.Graphics3D
 
 		public bool LoadPresetData()
 		{
-			CyOpenFileDialog loadMaterialDialog = new CyOpenFileDialog(CyFileType.BaseMaterial);
+			CyOpenFileDialog loadMaterialDialog = new CyOpenFileDialog(CyFileType.Material);
 			if (loadMaterialDialog.ShowDialog(Application.MDIWindow) == DialogResult.OK)
 			{
 				IMaterialLoader loader = loadMaterialDialog.ChosenLoader as IMaterialLoader;
@@ -766,7 +766,7 @@ namespace Brivelin.CyCore.Graphics3D
 
 		public bool SavePresetData()
 		{
-			CySaveFileDialog saveMaterialDialog = new CySaveFileDialog(CyFileType.BaseMaterial);
+			CySaveFileDialog saveMaterialDialog = new CySaveFileDialog(CyFileType.Material);
 			if (saveMaterialDialog.ShowDialog(Application.MDIWindow) == DialogResult.OK)
 			{
 				IMaterialWriter writer = saveMaterialDialog.ChosenWriter as IMaterialWriter;

@@ -299,7 +299,7 @@ namespace Brivelin.CyCore.Guides {
                 // Nothing is drawn in views that belong to a different view manager than the one
                 // where placement started.
                 if (viewMap.ViewMan != tool.StartViewMap.ViewMan) { return; }
-                if (tool.ExtensionType == ExtensionType.Circle) {
+                if (tool.ExtensionType == GuideLineExtensionType.Infinite) {
                     DrawInfinite(graphics, viewMap, point, tool);
                 }
                 else {

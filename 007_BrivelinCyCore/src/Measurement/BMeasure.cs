@@ -509,7 +509,7 @@ namespace Brivelin.CyCore.Measurement
             BaseObject checkLine = enumerator2.Current;
             if (checkLine is IAnchorPointsProvider)
             {
-              IVector3Enumerator enumerator3 = (checkLine as IAnchorPointsProvider).AnchorPoints.GetEnumerator();
+              var enumerator3 = (checkLine as IAnchorPointsProvider).AnchorPoints.GetEnumerator();
               {
                 while (enumerator3.MoveNext())
                 {
@@ -538,7 +538,7 @@ namespace Brivelin.CyCore.Measurement
             Vector2 point2 = new Vector2(this.p2.Transformed(plInv));
             if (checkObj is IMeasureIntersectionLinesProvider)
             {
-              ILine3Enumerator enumLine3 = (checkObj as IMeasureIntersectionLinesProvider).MeasureIntersectionLines.GetEnumerator();
+              var enumLine3 = (checkObj as IMeasureIntersectionLinesProvider).MeasureIntersectionLines.GetEnumerator();
               {
                 while (enumLine3.MoveNext())
                 {

@@ -200,7 +200,7 @@ namespace Brivelin.CyCore.Quantities
 
             // Unit clones are used, so the presentation changes below do not alter the global unit
             // configuration.
-            Unit uMeter = (GlobalConfig.Units[(int)CyUnitKind.Length].Clone()) as Unit;
+            Unit uMeter = (GlobalConfig.Units[(int)UnitType.Length].Clone()) as Unit;
             if (uMeter == null)
             {
                 return;
@@ -208,7 +208,7 @@ namespace Brivelin.CyCore.Quantities
 
             uMeter.SetPresentationDescription(0);
 
-            Unit uSquareMeter = (GlobalConfig.Units[(int)CyUnitKind.Area].Clone()) as Unit;
+            Unit uSquareMeter = (GlobalConfig.Units[(int)UnitType.Area].Clone()) as Unit;
             if (uSquareMeter == null)
             {
                 return;
@@ -546,7 +546,7 @@ namespace Brivelin.CyCore.Quantities
             FormulaCreatorSettings fcSettings = FormulaCreator.Settings;
 
             // Cloned, so changing the presentation does not touch the global unit.
-            Unit uMeter = (GlobalConfig.Units[(int)CyUnitKind.Length].Clone()) as Unit;
+            Unit uMeter = (GlobalConfig.Units[(int)UnitType.Length].Clone()) as Unit;
             if (uMeter == null)
             {
                 return;
@@ -554,7 +554,7 @@ namespace Brivelin.CyCore.Quantities
 
             uMeter.SetPresentationDescription(0);
 
-            Unit uSquareMeter = (GlobalConfig.Units[(int)CyUnitKind.Area].Clone()) as Unit;
+            Unit uSquareMeter = (GlobalConfig.Units[(int)UnitType.Area].Clone()) as Unit;
             if (uSquareMeter == null)
             {
                 return;

@@ -9,7 +9,6 @@ namespace Brivelin.CyCore.Text
 	using Brivelin.CyMath.Geo3D;
 
 	using Brivelin.CyGUI.Drawing;
-	using CyGI = Brivelin.CyGUI.Imaging;
 
 	/// <summary>
 	/// Settings page for a child text label: edits item text, separator, description and the frame

@@ -74,7 +74,7 @@ namespace Brivelin.CyCore.Text
 
 		private void InitializeComponent()
 		{
-			System.Resources.ComponentResourceManager resources = new System.Resources.ComponentResourceManager(typeof(ChildTextPropertiesPage));
+			System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(ChildTextPropertiesPage));
 			this.checkBoxAutoPlace = new System.Windows.Forms.CheckBox();
 			this.checkBoxAutoText = new System.Windows.Forms.CheckBox();
 			((System.ComponentModel.ISupportInitialize)(this)).BeginInit();

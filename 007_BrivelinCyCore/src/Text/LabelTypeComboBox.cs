@@ -5,7 +5,6 @@ namespace Brivelin.CyCore.Text
 	using Brivelin.CyGUI.Base;
 	using Brivelin.CyGUI.Controls;
 
-	using CyGI = Brivelin.CyGUI.Imaging;
 
 	/// <summary>
 	/// Owner-drawn combo box that shows one bitmap per label type.

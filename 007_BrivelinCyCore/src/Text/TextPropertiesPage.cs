@@ -143,7 +143,7 @@ namespace Brivelin.CyCore.Text
 		/// </summary>
 		private void InitializeComponent()
 		{
-			System.Resources.ComponentResourceManager resources = new System.Resources.ComponentResourceManager(typeof(TextPropertiesPage));
+			System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(TextPropertiesPage));
 			this.richTextEdit = new Brivelin.CyGUI.Controls.RichTextEdit();
 			((System.ComponentModel.ISupportInitialize)(this)).BeginInit();
 			this.SuspendLayout();

@@ -1,5 +1,6 @@
 using System;
 using Brivelin.CyMath;
+using Brivelin.PrilaZo;
 using Brivelin.CyMath.Geo3D;
 
 namespace Brivelin.CyCore.Tools

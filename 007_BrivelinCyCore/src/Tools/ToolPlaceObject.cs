@@ -196,7 +196,7 @@ namespace Brivelin.CyCore.Tools
                 if (!Util.NearZero(angle))
                     obj.Rotate(obj.Transformation.Matrix.Origin, Vector3.unitZ, angle, /* incrementally = */ false);
 
-                bool res = document.DocUndoManager.OpenEntry(UndoManager.UndoType.Inserted, ResourceHelper.GetString( Locale.L(13408) ) );
+                bool res = document.DocUndoManager.OpenEntry(UndoRedo.UndoManager.UndoType.Inserted, ResourceHelper.GetString( Locale.L(13408) ) );
                 document.Insert(obj, foil, Document.UndoMode.CreateItem);
                 document.DocUndoManager.CloseEntry();
             }

@@ -173,7 +173,7 @@ namespace Brivelin.CyCore.Editing.Wizards
                         _resultingObjects.Clear();
                         // ActiveFoil reads the application's current foil, not a foil of
                         // _document.
-                        FillFromFoil(CyCore.Editing.Application.ActiveFoil, typeFilter, _resultingObjects);
+                        FillFromFoil(CyCore.Application.ActiveFoil, typeFilter, _resultingObjects);
                         break;
                     }
                 case ChooseScopeType.AllFoils:
