@@ -62,7 +62,7 @@ namespace Brivelin.CyCore.Cursors
 		{
 			if (baseObject == null)
 			{
-				throw new BaseArgumentNullException(UA.L(4099));
+				throw new BaseArgumentNullException(A.UA.L(4099));
 			}
 			BaseObject baseObject2 = baseObject;
 			if (baseObject2 is BMeshObject)
@@ -90,7 +90,7 @@ namespace Brivelin.CyCore.Cursors
 		{
 			if (baseObjects == null)
 			{
-				throw new BaseArgumentNullException(UA.L(127793));
+				throw new BaseArgumentNullException(A.UA.L(127793));
 			}
 			ToolPlaceObject toolPlaceObject = tool as ToolPlaceObject;
 			double num = 0.0;
@@ -503,7 +503,7 @@ namespace Brivelin.CyCore.Cursors
 			}
 			catch (Exception exception)
 			{
-				Logging.Log(this, UA.L(127764), exception, LoggingType.Debug);
+				Logging.Log(this, A.UA.L(127764), exception, LoggingType.Debug);
 			}
 		}
 

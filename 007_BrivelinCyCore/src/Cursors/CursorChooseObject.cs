@@ -24,7 +24,7 @@ namespace Brivelin.CyCore.Cursors
 		{
 			if (tool == null)
 			{
-				throw new BaseArgumentNullException(UA.L(122903));
+				throw new BaseArgumentNullException(A.UA.L(122903));
 			}
 			this.lineWidth = 2;
 			this.lineColor = Color.Green;

@@ -222,11 +222,11 @@ namespace Brivelin.CyCore.Graphics2D
             switch (nameCase) {
                 // display Line start with caps
                 case TypeNameCase.Short:
-                    return ResourceHelper.GetString(1721);
+                    return ResourceHelper.GetString(A.UA.L(1721));
                 case TypeNameCase.ShortLower:
-                    return ResourceHelper.GetString(1721);
+                    return ResourceHelper.GetString(A.UA.L(1721));
                 case TypeNameCase.Long:
-                    return ResourceHelper.GetString(1721);
+                    return ResourceHelper.GetString(A.UA.L(1721));
                 default:
                     return base.GetTypeName(nameCase);
             }

@@ -335,13 +335,13 @@ namespace Brivelin.CyCore.Graphics3D
 
 			name = source.Name;
 			twoSided = source.TwoSided;
-			source.BaseColor.CopyValuesTo(ref baseColor);
+			source.BaseColor.CopyValuesTo(out baseColor);
 			diffuseIntensity = source.DiffuseIntensity;
-			source.SpecularColor.CopyValuesTo(ref specularColor);
+			source.SpecularColor.CopyValuesTo(out specularColor);
 			specularIntensity = source.SpecularIntensity;
 			shininess = source.Shininess;
 			isReflective = source.IsReflective;
-			source.EmissiveColor.CopyValuesTo(ref emissiveColor);
+			source.EmissiveColor.CopyValuesTo(out emissiveColor);
 			emissiveIntensity = source.EmissiveIntensity;
 			transparency = source.Transparency;
 			refraction = source.Refraction;

@@ -608,7 +608,7 @@ namespace Brivelin.CyCore.Graphics3D
             Factory = source.Factory.Name;
             Enabled = source.Enabled;
             Color lightColor = Color.Empty;
-            source.LightColor.CopyValuesTo(ref lightColor);
+            source.LightColor.CopyValuesTo(out lightColor);
             LightColor = lightColor;
             Intensity = source.Intensity;
 

@@ -45,8 +45,8 @@ namespace Brivelin.CyCore.Graphics3D
 			city = "Hanover";
 			country = "Germany";
 			timeZone = -1;
-			latitude = (52.099998).DegreesToRadians();
-			longitude = (9.35).DegreesToRadians();
+			latitude = Util.DegreesToRadians(52.099998);
+			longitude = Util.DegreesToRadians(9.35);
 			time = System.DateTime.Now;
             useSunAndMoon = false;
             ambientColor = Color.LightGoldenrodYellow;

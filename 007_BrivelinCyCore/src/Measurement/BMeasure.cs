@@ -473,7 +473,7 @@ namespace Brivelin.CyCore.Measurement
         return null;
         
       if (allObjectsAtPt.Count == 1)
-        return allObjectsAtPt[0];
+        return (BaseObject)allObjectsAtPt[0];
 
       if( allObjectsAtPtOther != null )
       {
@@ -481,12 +481,12 @@ namespace Brivelin.CyCore.Measurement
         {
           while (atPt.MoveNext())
           {
-            BaseObject checkAtPt = atPt.Current;
+            BaseObject checkAtPt = (BaseObject)atPt.Current;
             IIBaseObjectEnumerator atPtOther = allObjectsAtPtOther.GetEnumerator();
             {
               while (atPtOther.MoveNext())
               {
-                BaseObject checkAtPtOther = atPtOther.Current;
+                BaseObject checkAtPtOther = (BaseObject)atPtOther.Current;
                 if (checkAtPt == checkAtPtOther)
                 {
                   if (checkAtPt is IAnchorPointsProvider && checkAtPtOther is IAnchorPointsProvider)
@@ -506,7 +506,7 @@ namespace Brivelin.CyCore.Measurement
         {
           while (enumerator2.MoveNext())
           {
-            BaseObject checkLine = enumerator2.Current;
+            BaseObject checkLine = (BaseObject)enumerator2.Current;
             if (checkLine is IAnchorPointsProvider)
             {
               var enumerator3 = (checkLine as IAnchorPointsProvider).AnchorPoints.GetEnumerator();
@@ -530,7 +530,7 @@ namespace Brivelin.CyCore.Measurement
         {
           while (enumerator2.MoveNext())
           {
-            BaseObject checkObj = enumerator2.Current;
+            BaseObject checkObj = (BaseObject)enumerator2.Current;
 
             Poly2 convHull = checkObj.GetPoly2D(viewMan);
             Matrix4 plInv = viewMan.ViewPlane.CreateInverseMatrix();
@@ -563,7 +563,7 @@ namespace Brivelin.CyCore.Measurement
           }
         }
       }
-      return allObjectsAtPt[0];
+      return (BaseObject)allObjectsAtPt[0];
     }
 
 
@@ -674,7 +674,7 @@ namespace Brivelin.CyCore.Measurement
           {
             while (enum2.MoveNext())
             {
-              BaseObject currentObj = enum2.Current;
+              BaseObject currentObj = (BaseObject)enum2.Current;
               if (currentObj is IMeasureHeightProvider) {
                 Vector3List pnts = new Vector3List();
                 bool hasPnts = viewMap.GetMeasureIntersectionPoints(currentObj, currentLine, pnts);
@@ -975,7 +975,7 @@ namespace Brivelin.CyCore.Measurement
         {
           while (enum2.MoveNext())
           {
-            BaseObject current = enum2.Current;
+            BaseObject current = (BaseObject)enum2.Current;
             if (!this.IsAlreadyReferenced(current))
               this.AddReferenceTo(current);
           }

@@ -147,11 +147,11 @@ namespace Brivelin.CyCore.Tools
             // coordinates or distance.
             if (m_numberOfPoints == 1)
             {
-                Application.StatusbarText = string.Format(Locale.L(25200), ResourceHelper.GetString(39022), ResourceHelper.GetString(38979));
+                Application.StatusbarText = string.Format(Locale.L(25200), ResourceHelper.GetString(Locale.L(39022)), ResourceHelper.GetString(Locale.L(38979)));
             }
             else if (m_points.Count == 0)
             {
-                Application.StatusbarText = string.Format(Locale.L(25200), ResourceHelper.GetString(39022), ResourceHelper.GetString(39059));
+                Application.StatusbarText = string.Format(Locale.L(25200), ResourceHelper.GetString(Locale.L(39022)), ResourceHelper.GetString(Locale.L(39059)));
             }
             else
             {
@@ -159,14 +159,14 @@ namespace Brivelin.CyCore.Tools
                 double dist = m_points[m_points.Count - 1].GetDistanceTo(CurrentPoint);
 
                 Unit tempUnit = Application.DefaultLengthUnit;
-                string s = string.Format( Locale.L(39100), ResourceHelper.GetString(39022), ResourceHelper.GetString(39059), ResourceHelper.GetString(39201),
+                string s = string.Format( Locale.L(39100), ResourceHelper.GetString(Locale.L(39022)), ResourceHelper.GetString(Locale.L(39059)), ResourceHelper.GetString(Locale.L(39201)),
                     tempUnit.FormatValue(m_points[m_points.Count - 1].x, false),
                     tempUnit.FormatValue(m_points[m_points.Count - 1].y, false),
                     tempUnit.FormatValue(m_points[m_points.Count - 1].z, false),
-                    ResourceHelper.GetString(36802),
+                    ResourceHelper.GetString(Locale.L(36802)),
                     tempUnit.FormatValue(dist, false) );
                 // The input-mode hint is appended only while the input mode is toggled.
-                s += this.IsInputModeToggled ? (Locale.L(39246) + ResourceHelper.GetString(39251)) : string.Empty;
+                s += this.IsInputModeToggled ? (Locale.L(39246) + ResourceHelper.GetString(Locale.L(39251))) : string.Empty;
 
                 Application.StatusbarText = s;
             }

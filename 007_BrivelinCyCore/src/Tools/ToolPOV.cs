@@ -287,7 +287,7 @@ namespace Brivelin.CyCore.Tools
 
       m_Ortho = false;
       // Angles are kept in radians; the 45 degree default becomes about 0.785.
-      m_FieldOfView = Util.Deg2Rad(45.0);
+      m_FieldOfView = Util.DegreesToRadians(45.0);
       m_ViewMapCollList = new Brivelin.CyCore.Collections.ViewMapCollList();
       m_TargetViewMap = null;
 
@@ -402,7 +402,7 @@ namespace Brivelin.CyCore.Tools
 
         option = category.Options["FieldOfView"];
         if (null == option) { bRet = false; }
-        else { m_FieldOfView = null != option.Value ? (double)option.Value : Brivelin.CyMath.Util.Deg2Rad(45.0); }
+        else { m_FieldOfView = null != option.Value ? (double)option.Value : Brivelin.CyMath.Util.DegreesToRadians(45.0); }
 
         option = category.Options["Ortho"];
         if (null == option) { bRet = false; }

@@ -678,7 +678,7 @@ namespace Brivelin.CyCore.V2D
 
             // One calculator collects the triangles of the whole node tree so that occlusion
             // between children is taken into account.
-            HiddenLine.HiddenLine hiddenLineCalc = new HiddenLine.HiddenLine(HiddenLine.eUnitOfMeasurement.milimeter);
+            HiddenLine.HiddenLine hiddenLineCalc = new HiddenLine.HiddenLine(HiddenLine.eUnitOfMeasurement.mm);
             this.DecomposeSceneNode(meshObject, viewTransform, hiddenLineCalc);
 
             foreach (Poly2 resultedPoly in hiddenLineCalc.Compute())

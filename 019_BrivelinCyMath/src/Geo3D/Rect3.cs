@@ -57,6 +57,22 @@ namespace Brivelin.CyMath.Geo3D
             get { return leftBottom + (rightTop - leftTop); }
         }
 
+        /// <summary>
+        /// The length of the top edge, as Rect2.Width.
+        /// </summary>
+        public double Width
+        {
+            get { return leftTop.GetDistanceTo(rightTop); }
+        }
+
+        /// <summary>
+        /// The length of the left edge, as Rect2.Height.
+        /// </summary>
+        public double Height
+        {
+            get { return leftBottom.GetDistanceTo(leftTop); }
+        }
+
         public double Area
         {
             get { return leftBottom.GetDistanceTo(leftTop) * leftTop.GetDistanceTo(rightTop); }

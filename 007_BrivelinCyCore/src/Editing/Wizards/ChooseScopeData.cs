@@ -345,7 +345,7 @@ namespace Brivelin.CyCore.Editing.Wizards
             IIBaseObjectEnumerator e = foil.BaseObjectList.GetEnumerator();
             while(e.MoveNext())
             {
-                BaseObject o = e.Current;
+                BaseObject o = (BaseObject)e.Current;
 
                 // Check geometry type.
                 if(typeFilter != null)
