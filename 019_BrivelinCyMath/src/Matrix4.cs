@@ -193,6 +193,23 @@ namespace Brivelin.CyMath
             InitTranslated(t.x, t.y, t.z);
         }
 
+        /// <summary>
+        /// Makes this the frame with the given origin and axes: local (x, y, z) maps to
+        /// origin + x*xAxis + y*yAxis + z*zAxis (rows are the axes, the last row the origin, as
+        /// InitTranslated).
+        /// </summary>
+        public void SetCoordinateSystem(Vector3 origin, Vector3 xAxis, Vector3 yAxis, Vector3 zAxis)
+        {
+            InitIdentity();
+            Vector3[] rows = { xAxis, yAxis, zAxis, origin };
+            for (int i = 0; i < 4; i++)
+            {
+                m[i, 0] = rows[i].x;
+                m[i, 1] = rows[i].y;
+                m[i, 2] = rows[i].z;
+            }
+        }
+
         public void InitScaled(double sx, double sy, double sz)
         {
             InitIdentity();

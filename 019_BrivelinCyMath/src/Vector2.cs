@@ -149,6 +149,15 @@ namespace Brivelin.CyMath
             get { return Math.Atan2(y, x); }
         }
 
+        /// <summary>
+        /// The unit vector in the direction of the angle in radians against the x axis (the
+        /// inverse of Angle).
+        /// </summary>
+        public static Vector2 Vector2FromAngle(double angle)
+        {
+            return new Vector2(Math.Cos(angle), Math.Sin(angle));
+        }
+
         #endregion
 
         #region ICloneable, IComparable, ISerializable

@@ -350,7 +350,7 @@ namespace Brivelin.CyCore.Guides
                         if (snapInfo[0].Type == SnapData.SnapType.Intersection ||
                             snapInfo[0].Type == SnapData.SnapType.Point)
                         {
-                            if (snapInfo[0].SnapPoint.GetLocation(snapLine.p1, snapLine.p2) == Brivelin.CyMath.Util.VectorSide.Inner)
+                            if (snapInfo[0].SnapPoint.GetLocation(snapLine.p1, snapLine.p2) == Brivelin.CyMath.Util.VectorSide.Collinear)
                             {
                                 clear = false;
                             }
@@ -535,7 +535,7 @@ namespace Brivelin.CyCore.Guides
                 else
                     target = firstPoint.AddedToPoint(parallelDistance, snapDirection.PerpendicularedRight());
 
-                if (this.lineExtensionType == GuideLineExtensionType.Ray)
+                if (this.lineExtensionType == GuideLineExtensionType.Infinite)
                 {
 
                     this.startPoint = new Vector3(target);

@@ -46,7 +46,7 @@ namespace Brivelin.CyCore.Guides
             // inserts nothing.
             switch (this.Type)
             {
-                case ToolRectangle.RectType.Corner:
+                case ToolRectangle.RectType.TwoPoints:
                     {
                         // The view map remembered at the first point decides where the guide goes,
                         // even if the second point was picked in another view.

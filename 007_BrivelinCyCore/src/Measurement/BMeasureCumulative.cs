@@ -162,7 +162,7 @@ namespace Brivelin.CyCore.Measurement
                         Props.GuideLineProps, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable);
 
                 // Insert blanking line or circle
-                if (Props.MarginStyle == MarginStyle.Line)
+                if (Props.MarginStyle == MarginStyle.Slash)
                 {
                     // The margin stroke runs diagonally at 45° between the line direction and the
                     // perpendicular, through the tick centre.

@@ -432,7 +432,7 @@ namespace Brivelin.CyCore.Measurement
             Vector2 pt2 = new Vector2(viewMan.WCtoViewManC(newP2));
             Vector2 direction = pt2.SubtractNormalized(pt1);
 
-            if (Props.MarginStyle == MarginStyle.Line)
+            if (Props.MarginStyle == MarginStyle.Slash)
             {
                 // Builds a direction at 45 degrees between the line and its perpendicular, because
                 // equal steps along both are added. The margin mark is MarginLength long and

@@ -30,7 +30,7 @@ namespace Brivelin.CyCore.Measurement
             ViewMap2D viewMap2D = viewMap as ViewMap2D;
             if (viewMap2D == null) return;
 
-            if (margintyle == MarginStyle.Dot)
+            if (margintyle == MarginStyle.Circle)
             {
                 // The tick direction comes from a point 0.25 along the line and 0.25 across it,
                 // which is 45 degrees from the line. Each tick then spans 0.075 either side of the
@@ -182,7 +182,7 @@ namespace Brivelin.CyCore.Measurement
                                 Vector2 v2 = viewMap2D.WorldCtoViewManC(point);
 
                                 Vector2 vector1 = v1.SubtractNormalized(v0);
-                                Vector2 ve2 = v2.AddedToPoint(1.0, vector1);
+                                Vector2 vEnd = v2.AddedToPoint(1.0, vector1);
 
                                 Vector2 vector2;
                                 if (v2.OnLeftSide(v0, v1))
@@ -199,13 +199,13 @@ namespace Brivelin.CyCore.Measurement
                                 // perpendicular through v1. The distance from v1 to that meeting
                                 // point is the offset. For example, segment (0,0)-(10,0) and
                                 // cursor (3,4) give an offset of 4.
-                                Intersection2.LineIntersectionResult r1 = Intersection2.IntersectionTwoLines(v2, ve2, v1, v3);
+                                Intersection2.LineIntersectionResult r1 = Intersection2.IntersectionTwoLines(v2, vEnd, v1, v3);
 
                                 if (r1.Hit)
                                 {
                                     double dx = v1.Subtracted(r1.IntersectionPoint).Length;
                                     v2 = v0.AddedToPoint(dx, vector2);
-                                    ve2 = v1.AddedToPoint(dx, vector2);
+                                    vEnd = v1.AddedToPoint(dx, vector2);
 
                                     // MeasurePoints holds the two offset ends. They are
                                     // overwritten when present and appended otherwise, so the list
@@ -215,9 +215,9 @@ namespace Brivelin.CyCore.Measurement
                                     else
                                         mt.MeasurePoints.Add(viewMap2D.ViewManCtoWorldC(v2));
                                     if (mt.MeasurePoints.Count > 1)
-                                        mt.MeasurePoints[1] = viewMap2D.ViewManCtoWorldC(ve2);
+                                        mt.MeasurePoints[1] = viewMap2D.ViewManCtoWorldC(vEnd);
                                     else
-                                        mt.MeasurePoints.Add(viewMap2D.ViewManCtoWorldC(ve2));
+                                        mt.MeasurePoints.Add(viewMap2D.ViewManCtoWorldC(vEnd));
                                     DrawHorzTrace(gdi, viewMap, mt.MeasurePoints[0], mt.MeasurePoints[1], mt.Props.MarginStyle);
                                 }
                             }

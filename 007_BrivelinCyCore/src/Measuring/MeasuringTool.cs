@@ -22,7 +22,7 @@ namespace Brivelin.CyCore.Measuring
 	public class MeasuringTool : ToolTwoPoints
 	{
 		private MeasuringProperties properties = null;
-		private MeasuringType measuringType = MeasuringType.Simple;
+		private MeasuringType measuringType = MeasuringType.Distance;
 		
 		private Point p1;
 		private Point p2;

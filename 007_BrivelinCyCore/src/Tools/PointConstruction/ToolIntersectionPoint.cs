@@ -110,7 +110,7 @@ namespace Brivelin.CyCore.Tools.PointConstruction
 
                         // The tolerance sets how close to parallel two lines may be before they
                         // count as having no intersection.
-                        if (this.snapInfo[0].SnapLine.IntersectLine(cursorIntersectionPoint.FirstIntersectionLine, 1.0000000000000002e-10, intersectionPoint) != Line2.IntersectLineResult.Parallels)
+                        if (this.snapInfo[0].SnapLine.IntersectLine(cursorIntersectionPoint.FirstIntersectionLine, 1.0000000000000002e-10, intersectionPoint) != Line2.IntersectLineResult.None)
                         {
                             cursorIntersectionPoint.CurrentSnapLine = this.snapInfo[0].SnapLine;
                             // The 2D intersection is mapped into 3D model space, the form
