@@ -295,7 +295,7 @@ namespace Brivelin.CyCore.Cursors
     /// </summary>
     /// <param name="point">The point at which the cursor is located.</param>
     /// <param name="color">The color of the lines; pass <i>null</i> for an adequate default.</param>
-    protected void DrawCrosswire3D(Vector3 point, Color4 color)
+    protected void DrawCrosswire3D(Vector3 point, Color4 color = null)
     {
       // Nothing is added without a scene node. The DrawCrosswire3D flag can switch the crosswire
       // off even when a node exists.
@@ -353,7 +353,7 @@ namespace Brivelin.CyCore.Cursors
     /// </summary>
     /// <param name="poly">The polygon that should be drawn.</param>
     /// <param name="color">The color of the lines; pass <i>null</i> for an adequate default.</param>
-    protected void DrawPolygon3D(Poly3 poly, Color4 color)
+    protected void DrawPolygon3D(Poly3 poly, Color4 color = null)
     {
       if (visuObject == null || poly == null)
         return;

@@ -66,6 +66,14 @@ namespace Brivelin.CyMath.Geo2D
         }
 
         /// <summary>
+        /// As Discretize(closePolygon, n) with the ellipse's default segment count.
+        /// </summary>
+        public Poly2 Discretize(bool closePolygon)
+        {
+            return Discretize(closePolygon, Ellipse2.DefaultDiscretizationSegments);
+        }
+
+        /// <summary>
         /// Points from the start to the end point (numberOfSegments + 1 of them); closePolygon
         /// sets the Closed flag, which joins the end back to the start.
         /// </summary>

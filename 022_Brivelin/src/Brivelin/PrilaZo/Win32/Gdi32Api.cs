@@ -65,6 +65,18 @@ namespace Brivelin.PrilaZo.Win32
 		[DllImport("gdi32.dll")]
 		public static extern int StretchDIBits(IntPtr hdc, int xDest, int yDest, int destWidth, int destHeight, int xSrc, int ySrc, int srcWidth, int srcHeight, int[] bits, ref BITMAPINFO bmi, uint usage, int rop);
 
+		/// <summary>
+		/// Writes the text at x, y in the selected font (nonzero on success).
+		/// </summary>
+		[DllImport("gdi32.dll", CharSet = CharSet.Auto)]
+		public static extern IntPtr TextOut(IntPtr hdc, int x, int y, string text, int length);
+
+		/// <summary>
+		/// Sets the text alignment flags of the device context; returns the previous ones.
+		/// </summary>
+		[DllImport("gdi32.dll")]
+		public static extern int SetTextAlign(IntPtr hdc, int align);
+
 		private Gdi32Api() {}
 	}
 }

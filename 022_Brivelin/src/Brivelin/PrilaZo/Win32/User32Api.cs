@@ -327,6 +327,22 @@ namespace Brivelin.PrilaZo.Win32 {
 		[DllImport ("User32.dll")]
 		public static extern bool MessageBeep(int uType);
 
+		/// <summary>
+		/// The system sounds MessageBeep plays.
+		/// </summary>
+		public enum MessageBeepType
+		{
+			MB_OK = 0x00,
+			MB_ICONHAND = 0x10,
+			MB_ICONQUESTION = 0x20,
+			MB_ICONEXCLAMATION = 0x30,
+			MB_ICONASTERISK = 0x40,
+			SIMPLE_BEEP = -1
+		}
+
+		[DllImport ("User32.dll")]
+		public static extern bool MessageBeep(MessageBeepType uType);
+
 		#endregion
 	}
 }

@@ -100,6 +100,9 @@ namespace Brivelin.MeltaBex.Collections {
 			public void Reset() {
 				index = -1;
 			}
+
+			public void Dispose() {
+			}
 		}
 	}
 }

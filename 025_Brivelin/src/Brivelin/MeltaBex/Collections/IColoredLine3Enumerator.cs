@@ -5,7 +5,7 @@ namespace Brivelin.MeltaBex.Collections {
 	/// <summary>
 	/// Typed enumerator that yields ColoredLine3 values through Current.
 	/// </summary>
-	public interface IColoredLine3Enumerator {
+	public interface IColoredLine3Enumerator : System.IDisposable {
 		ColoredLine3 Current { get; }
 	
 		bool MoveNext();
