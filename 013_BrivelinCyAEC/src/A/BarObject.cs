@@ -8,8 +8,8 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CaltaRa.Elements;
-using Brivelin.CaltaRa.Controls.OpeningConstruction;
+using Brivelin.CyAEC.Elements;
+using Brivelin.CyAEC.Controls.OpeningConstruction;
 
 
 
@@ -21,12 +21,12 @@ namespace A
 	/// </summary>
 	internal class BarObject : Brivelin.CyCore.BaseObject
 	{
-		public BarObject( Brivelin.CyCore.Document document, Brivelin.CaltaRa.Elements.OpeningConstruction.BarBase bar ) : base( document )
+		public BarObject( Brivelin.CyCore.Document document, Brivelin.CyAEC.Elements.OpeningConstruction.BarBase bar ) : base( document )
 		{
 			this.bar = bar;
 			// The property page works on its own clone of the bar, so edits reach this bar only
 			// through OnAppliedData.
-			int bar_props = this.objectProps.Add( new Brivelin.CaltaRa.Controls.OpeningConstruction.BaseBarProperties( bar ) );
+			int bar_props = this.objectProps.Add( new Brivelin.CyAEC.Controls.OpeningConstruction.BaseBarProperties( bar ) );
 		}
 
 		/// <summary>
@@ -38,7 +38,7 @@ namespace A
 			this.bar = source.bar;
 		}
 		
-		public Brivelin.CaltaRa.Elements.OpeningConstruction.BarBase Bar
+		public Brivelin.CyAEC.Elements.OpeningConstruction.BarBase Bar
 		{
 			get
 			{
@@ -46,7 +46,7 @@ namespace A
 			}
 		}
 
-		internal Brivelin.CaltaRa.Controls.OpeningConstruction.BarEditorControl BarEditor
+		internal Brivelin.CyAEC.Controls.OpeningConstruction.BarEditorControl BarEditor
 		{
 			get
 			{
@@ -87,7 +87,7 @@ namespace A
 		{
 			base.OnAppliedData( eventArgs );
 
-			Brivelin.CaltaRa.Controls.OpeningConstruction.BaseBarProperties props = this.objectProps.GetTypedObject( typeof( Brivelin.CaltaRa.Controls.OpeningConstruction.BaseBarProperties ) ) as Brivelin.CaltaRa.Controls.OpeningConstruction.BaseBarProperties;
+			Brivelin.CyAEC.Controls.OpeningConstruction.BaseBarProperties props = this.objectProps.GetTypedObject( typeof( Brivelin.CyAEC.Controls.OpeningConstruction.BaseBarProperties ) ) as Brivelin.CyAEC.Controls.OpeningConstruction.BaseBarProperties;
 			if (props != null)
 			{
 				// Only start and end positions are taken back from the page's clone; any other bar
@@ -150,13 +150,13 @@ namespace A
 			switch (nameCase)
 			{
 				case TypeNameCase.LowerSingular:
-					return Brivelin.CaltaRa.ResourceHelper.GetString( PP.L(0x2f4b) );
+					return Brivelin.CyAEC.ResourceHelper.GetString( PP.L(0x2f4b) );
 
 				case TypeNameCase.UpperSingular:
-					return Brivelin.CaltaRa.ResourceHelper.GetString( PP.L(0x2f32) );
+					return Brivelin.CyAEC.ResourceHelper.GetString( PP.L(0x2f32) );
 				
 				case TypeNameCase.UpperPlural:
-					return Brivelin.CaltaRa.ResourceHelper.GetString( PP.L(0x2f15) );
+					return Brivelin.CyAEC.ResourceHelper.GetString( PP.L(0x2f15) );
 			}
 
 			return base.GetTypeName( nameCase );
@@ -181,8 +181,8 @@ namespace A
 		}
 
 		#region variables
-		private Brivelin.CaltaRa.Controls.OpeningConstruction.BarEditorControl barEditor;
-		protected readonly Brivelin.CaltaRa.Elements.OpeningConstruction.BarBase bar;
+		private Brivelin.CyAEC.Controls.OpeningConstruction.BarEditorControl barEditor;
+		protected readonly Brivelin.CyAEC.Elements.OpeningConstruction.BarBase bar;
 		#endregion
 	}
 }

@@ -15,8 +15,8 @@ using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
 using Brivelin.PrilaZo;
 using GarmeZo;
-using Brivelin.CaltaRa.Elements;
-using Brivelin.CaltaRa.Elements.Roof;
+using Brivelin.CyAEC.Elements;
+using Brivelin.CyAEC.Elements.Roof;
 
 namespace A
 {

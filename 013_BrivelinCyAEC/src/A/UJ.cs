@@ -1,8 +1,8 @@
 using System;
 using GarmeZo;
-using Brivelin.CaltaRa;
-using Brivelin.CaltaRa.Elements;
-using Brivelin.CaltaRa.Elements.Roof;
+using Brivelin.CyAEC;
+using Brivelin.CyAEC.Elements;
+using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;

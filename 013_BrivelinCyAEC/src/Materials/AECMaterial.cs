@@ -17,6 +17,7 @@ using Brivelin.PrilaZo.Globalization;
 using Brivelin.CyGUI.ComponentModel;
 using Brivelin.CyCore;
 using Brivelin.CyAEC.Collections;
+using YL = A;
 
 namespace Brivelin.CyAEC.Materials
 {

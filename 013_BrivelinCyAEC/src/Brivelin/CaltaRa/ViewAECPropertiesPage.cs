@@ -3,7 +3,7 @@ using Brivelin.CyGUI.Base;
 using System.Windows.Forms;
 using Brivelin.CyGUI.Controls;
 
-namespace Brivelin.CaltaRa {
+namespace Brivelin.CyAEC {
     /// <summary>
     /// Settings page for roof and stair display in plan views. Line and fill previews are bound
     /// once in OnInitDialogPage, while checkboxes and numeric editors are copied to or from the

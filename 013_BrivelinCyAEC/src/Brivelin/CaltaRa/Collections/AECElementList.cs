@@ -1,11 +1,11 @@
 using System;
 using System.Collections;
 using System.Runtime.CompilerServices;
-using Brivelin.CaltaRa.Elements;
+using Brivelin.CyAEC.Elements;
 using Brivelin.PrilaZo;
 using NineRays.Obfuscator;
 
-namespace Brivelin.CaltaRa.Collections
+namespace Brivelin.CyAEC.Collections
 {
     /// <summary>
     /// Represents a strongly typed list of <see cref="IAECElement"/> objects that can be accessed by index. 

@@ -1,4 +1,4 @@
-namespace Brivelin.CaltaRa.Collections {
+namespace Brivelin.CyAEC.Collections {
 	using System;
 
 
@@ -27,7 +27,7 @@ namespace Brivelin.CaltaRa.Collections {
 			[NineRays.Obfuscator.NotObfuscate()]
 			public bool IsUnique = false;
 			[NineRays.Obfuscator.NotObfuscate()]
-			public Brivelin.CaltaRa.Model.BApartment[] Items;
+			public Brivelin.CyAEC.Model.BApartment[] Items;
 			#endregion
 			public Data() {
 			}
@@ -339,8 +339,8 @@ namespace Brivelin.CaltaRa.Collections {
 			// IsUnique.
 			int count = _data.Count;
 			ApartmentList newCopy = new ApartmentList(count);
-			Brivelin.CaltaRa.Model.BApartment[] contents = _data.Items;
-			Brivelin.CaltaRa.Model.BApartment[] newContents = newCopy._data.Items;
+			Brivelin.CyAEC.Model.BApartment[] contents = _data.Items;
+			Brivelin.CyAEC.Model.BApartment[] newContents = newCopy._data.Items;
 			for (int i = 0; i < count; ++i) {
 				if (contents[i] != null) {
 					newContents[i] = (Model.BApartment)contents[i].Clone();
@@ -359,7 +359,7 @@ namespace Brivelin.CaltaRa.Collections {
 		///    true if value is found in the ApartmentList;
 		///    otherwise, false.
 		/// </returns>
-		public bool Contains(Brivelin.CaltaRa.Model.BApartment value) {
+		public bool Contains(Brivelin.CyAEC.Model.BApartment value) {
 			return IndexOf(value) >= 0;
 		}
 		bool System.Collections.IList.Contains(object value) {
@@ -381,7 +381,7 @@ namespace Brivelin.CaltaRa.Collections {
 		/// </returns>
 		public int IndexOf(Model.BApartment value) {
 			int count = _data.Count;
-			Brivelin.CaltaRa.Model.BApartment[] items = _data.Items;
+			Brivelin.CyAEC.Model.BApartment[] items = _data.Items;
 			// Null is searched for separately, so a null value matches the first null slot within
 			// Count.
 			if (value == null) {
@@ -414,7 +414,7 @@ namespace Brivelin.CaltaRa.Collections {
 		///    The Object to insert into the ApartmentList.
 		///    A null reference (Nothing in Visual Basic) is a valid value.
 		/// </param>
-		public virtual void Insert(int index, Brivelin.CaltaRa.Model.BApartment value) {
+		public virtual void Insert(int index, Brivelin.CyAEC.Model.BApartment value) {
 			int n = _data.Count;
 			if (index < 0) {
 				throw new Brivelin.PrilaZo.BaseArgumentOutOfRangeException("index", index, ">=0");
@@ -468,7 +468,7 @@ namespace Brivelin.CaltaRa.Collections {
 		///    The Object value to remove from the ApartmentList.
 		///    A null reference (Nothing in Visual Basic) is a valid value.
 		/// </param>
-		public void Remove(Brivelin.CaltaRa.Model.BApartment value) {
+		public void Remove(Brivelin.CyAEC.Model.BApartment value) {
 			int index = IndexOf(value);
 			if (index >= 0) {
 				RemoveAt(index);
@@ -490,7 +490,7 @@ namespace Brivelin.CaltaRa.Collections {
 				throw new Brivelin.PrilaZo.BaseArgumentOutOfRangeException("index", index, "<Count");
 			}
 			int n;
-			Brivelin.CaltaRa.Model.BApartment[] items;
+			Brivelin.CyAEC.Model.BApartment[] items;
 			// The count is decremented before the shift, so n is both the new count and the index
 			// of the slot that becomes free. For example, removing index 1 from 4 items gives n =
 			// 3, moves items 2 and 3 down into slots 1 and 2, then clears slot 3.
@@ -744,7 +744,7 @@ namespace Brivelin.CaltaRa.Collections {
 		///    Add a BApartment to the end of the ApartmentList.
 		/// </summary>
 		/// <seealso cref="ApartmentList.AddRange"/>
-		public virtual int Add(Brivelin.CaltaRa.Model.BApartment value) {
+		public virtual int Add(Brivelin.CyAEC.Model.BApartment value) {
 			if (_data.IsUnique) { // check if add
 				CheckUnique(value);
 			}
@@ -837,7 +837,7 @@ namespace Brivelin.CaltaRa.Collections {
 				_index = -1;
 			}
 			#region IEnumerator
-			public Brivelin.CaltaRa.Model.BApartment Current {
+			public Brivelin.CyAEC.Model.BApartment Current {
 				get {
 					if (_index < 0 || _index >= _data.Count) {
 						throw new System.InvalidOperationException("Past the end of collection");
@@ -973,7 +973,7 @@ namespace Brivelin.CaltaRa.Collections {
 			/// </summary>
 			/// <remarks>Not supported: throws NotSupportedException.</remarks>
 			/// <exception cref="NotSupportedException">Not supported.</exception>
-			public override void Insert(int index, Brivelin.CaltaRa.Model.BApartment value) {
+			public override void Insert(int index, Brivelin.CyAEC.Model.BApartment value) {
 				throw new System.NotSupportedException("This is a Read Only List");
 			}
 

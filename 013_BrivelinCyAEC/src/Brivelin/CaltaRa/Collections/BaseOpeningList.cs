@@ -1,9 +1,9 @@
-namespace Brivelin.CaltaRa.Collections
+namespace Brivelin.CyAEC.Collections
 {
   using System;
   using System.Collections;
   using Brivelin.CyCore;
-  using Brivelin.CaltaRa.Elements;
+  using Brivelin.CyAEC.Elements;
   
   /// <summary>
   /// Represents a list of BaseOpening objects with various utility methods.

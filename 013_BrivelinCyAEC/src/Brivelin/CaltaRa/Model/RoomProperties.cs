@@ -7,7 +7,7 @@ using Brivelin.PrilaZo.Configuration;
 using System;
 using System.Runtime.Serialization;
 
-namespace Brivelin.CaltaRa.Model;
+namespace Brivelin.CyAEC.Model;
 
 /// <summary>
 /// Room data for the dialog and serialization. The apartment is kept as an object reference at run

@@ -1,4 +1,4 @@
-using Brivelin.CaltaRa.Collections;
+using Brivelin.CyAEC.Collections;
 using Brivelin.CyCore;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
@@ -12,7 +12,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 
-namespace Brivelin.CaltaRa.Model;
+namespace Brivelin.CyAEC.Model;
 
 public partial class RoomPropertiesPage : CyUserDialogPage
 {

@@ -1,11 +1,11 @@
-using Brivelin.CaltaRa.Collections;
+using Brivelin.CyAEC.Collections;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
 using Infragistics.Win.Misc;
 using System;
 using System.Windows.Forms;
 
-namespace Brivelin.CaltaRa.Model;
+namespace Brivelin.CyAEC.Model;
 
 public partial class RoomPropertiesPage : CyUserDialogPage
 {

@@ -6,7 +6,7 @@ using Brivelin.PrilaZo.Configuration;
 using System;
 using System.Runtime.Serialization;
 
-namespace Brivelin.CaltaRa.Model;
+namespace Brivelin.CyAEC.Model;
 
 [Serializable]
 public class StoryProperties : BaseProperties, ICyDialogPageProvider, ICyDialogDefaultsProvider

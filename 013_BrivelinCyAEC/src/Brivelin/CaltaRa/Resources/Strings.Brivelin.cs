@@ -1,4 +1,4 @@
-namespace Brivelin.CaltaRa.Resources {
+namespace Brivelin.CyAEC.Resources {
     /// <summary>
     ///   Eine stark typisierte Ressourcenklasse zum Suchen von lokalisierten Zeichenfolgen usw.
     /// </summary>

@@ -29,7 +29,10 @@ namespace Brivelin.PrilaZo.Attributes
     Copyable,
     Container,
     Color,
-    Any
+    Any,
+    ReadWrite,
+    Editable,
+    UiVisible
   }
 
   #endregion

@@ -7,11 +7,11 @@ using System.Windows.Forms;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CaltaRa;
-using Brivelin.CaltaRa.Elements;
-using Brivelin.CaltaRa.Elements.OpeningConstruction;
+using Brivelin.CyAEC;
+using Brivelin.CyAEC.Elements;
+using Brivelin.CyAEC.Elements.OpeningConstruction;
 
-namespace Brivelin.CaltaRa.Controls.OpeningConstruction
+namespace Brivelin.CyAEC.Controls.OpeningConstruction
 {
 	[Serializable()]
 	public class BaseBarProperties : AECProperties, Brivelin.CyGUI.Base.ICyDialogPageProvider
@@ -20,9 +20,9 @@ namespace Brivelin.CaltaRa.Controls.OpeningConstruction
 		/// The bar is cloned so edits on the page stay apart from the drawn bar until they are
 		/// applied.
 		/// </summary>
-		public BaseBarProperties( Brivelin.CaltaRa.Elements.OpeningConstruction.BarBase bar ) : base( typeof( A.BarObject ), 0 )
+		public BaseBarProperties( Brivelin.CyAEC.Elements.OpeningConstruction.BarBase bar ) : base( typeof( A.BarObject ), 0 )
 		{
-			this.bar = (Brivelin.CaltaRa.Elements.OpeningConstruction.BarBase)bar.Clone();
+			this.bar = (Brivelin.CyAEC.Elements.OpeningConstruction.BarBase)bar.Clone();
 		}
 
 		public BaseBarProperties( BaseBarProperties source ) : base( source )
@@ -30,7 +30,7 @@ namespace Brivelin.CaltaRa.Controls.OpeningConstruction
 			// Guards the copy constructor, which would otherwise fail on source.bar with a less
 			// clear error.
 			if (source == null) throw new Brivelin.PrilaZo.BaseArgumentNullException(A.PP.L(0x11df));
-			this.bar = (Brivelin.CaltaRa.Elements.OpeningConstruction.BarBase)source.bar.Clone();
+			this.bar = (Brivelin.CyAEC.Elements.OpeningConstruction.BarBase)source.bar.Clone();
 		}
 
 		/// <summary>
@@ -39,7 +39,7 @@ namespace Brivelin.CaltaRa.Controls.OpeningConstruction
 		/// </summary>
 		protected BaseBarProperties( SerializationInfo info, StreamingContext context ) : base( info, context )
 		{
-			this.bar = (Brivelin.CaltaRa.Elements.OpeningConstruction.BarBase) info.GetValue( A.PP.L(0x13401), typeof( Brivelin.CaltaRa.Elements.OpeningConstruction.BarBase ));
+			this.bar = (Brivelin.CyAEC.Elements.OpeningConstruction.BarBase) info.GetValue( A.PP.L(0x13401), typeof( Brivelin.CyAEC.Elements.OpeningConstruction.BarBase ));
 		}
 
 		public override void CopyValuesTo( CyDialogData destination )
@@ -93,7 +93,7 @@ namespace Brivelin.CaltaRa.Controls.OpeningConstruction
 			info.AddValue( A.PP.L(0x13401), this.bar );
 		}
 
-		public Brivelin.CaltaRa.Elements.OpeningConstruction.BarBase Bar
+		public Brivelin.CyAEC.Elements.OpeningConstruction.BarBase Bar
 		{
 			get
 			{
@@ -102,7 +102,7 @@ namespace Brivelin.CaltaRa.Controls.OpeningConstruction
 		}
 
 		#region variables
-		readonly Brivelin.CaltaRa.Elements.OpeningConstruction.BarBase bar;
+		readonly Brivelin.CyAEC.Elements.OpeningConstruction.BarBase bar;
 		#endregion
 	}
 }

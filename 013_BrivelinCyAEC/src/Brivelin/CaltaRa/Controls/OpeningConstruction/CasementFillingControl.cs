@@ -7,13 +7,13 @@ using Infragistics.Win;
 using Infragistics.Win.UltraWinEditors;
 
 using Brivelin.CyGUI;
-using Brivelin.CaltaRa;
-using Brivelin.CaltaRa.Collections;
-using Brivelin.CaltaRa.Materials;
-using Brivelin.CaltaRa.Elements;
-using Brivelin.CaltaRa.Elements.OpeningConstruction;
+using Brivelin.CyAEC;
+using Brivelin.CyAEC.Collections;
+using Brivelin.CyAEC.Materials;
+using Brivelin.CyAEC.Elements;
+using Brivelin.CyAEC.Elements.OpeningConstruction;
 
-namespace Brivelin.CaltaRa.Controls.OpeningConstruction
+namespace Brivelin.CyAEC.Controls.OpeningConstruction
 {
 	/// <summary>
 	/// Allows editing of filling parameters of a casement.
@@ -122,7 +122,7 @@ namespace Brivelin.CaltaRa.Controls.OpeningConstruction
 				{
 					this.filling_options.Value = FillingOptionButtons.Blank;
 				}
-				else if (this.casement.Filling is Brivelin.CaltaRa.Elements.OpeningConstruction.FillingSolid)
+				else if (this.casement.Filling is Brivelin.CyAEC.Elements.OpeningConstruction.FillingSolid)
 				{
 					this.filling_options.Value = FillingOptionButtons.SolidGray;
 				}
@@ -183,9 +183,9 @@ namespace Brivelin.CaltaRa.Controls.OpeningConstruction
 				{
 					// An existing solid filling is kept, so its depth and materials survive
 					// reselecting the same option.
-					if (!(this.casement.Filling is Brivelin.CaltaRa.Elements.OpeningConstruction.FillingSolid))
+					if (!(this.casement.Filling is Brivelin.CyAEC.Elements.OpeningConstruction.FillingSolid))
 					{
-						this.casement.Filling = new Brivelin.CaltaRa.Elements.OpeningConstruction.FillingSolid(this.casement);
+						this.casement.Filling = new Brivelin.CyAEC.Elements.OpeningConstruction.FillingSolid(this.casement);
 					}
 					break;
 				}
@@ -304,13 +304,13 @@ namespace Brivelin.CaltaRa.Controls.OpeningConstruction
 			this.filling_options.BackColor = System.Drawing.Color.Transparent;
 			this.filling_options.BackColorInternal = System.Drawing.Color.Transparent;
 			this.filling_options.BorderStyle = Infragistics.Win.UIElementBorderStyle.None;
-			valueListItem1.DataValue = Brivelin.CaltaRa.Controls.OpeningConstruction.FillingOptionButtons.Blank;
+			valueListItem1.DataValue = Brivelin.CyAEC.Controls.OpeningConstruction.FillingOptionButtons.Blank;
 			resources.ApplyResources(valueListItem1, A.PP.L(0x64c8));
-			valueListItem2.DataValue = Brivelin.CaltaRa.Controls.OpeningConstruction.FillingOptionButtons.SolidGray;
+			valueListItem2.DataValue = Brivelin.CyAEC.Controls.OpeningConstruction.FillingOptionButtons.SolidGray;
 			resources.ApplyResources(valueListItem2, A.PP.L(0x6502));
-			valueListItem3.DataValue = Brivelin.CaltaRa.Controls.OpeningConstruction.FillingOptionButtons.SolidBlue;
+			valueListItem3.DataValue = Brivelin.CyAEC.Controls.OpeningConstruction.FillingOptionButtons.SolidBlue;
 			resources.ApplyResources(valueListItem3, A.PP.L(0x653c));
-			valueListItem4.DataValue = Brivelin.CaltaRa.Controls.OpeningConstruction.FillingOptionButtons.HoneyComb;
+			valueListItem4.DataValue = Brivelin.CyAEC.Controls.OpeningConstruction.FillingOptionButtons.HoneyComb;
 			resources.ApplyResources(valueListItem4, A.PP.L(0x65b4));
 			this.filling_options.Items.AddRange(new Infragistics.Win.ValueListItem[] {
             valueListItem1,
@@ -374,7 +374,7 @@ namespace Brivelin.CaltaRa.Controls.OpeningConstruction
 		#endregion
 	
 		#region variables
-        private Brivelin.CaltaRa.Elements.OpeningConstruction.Casement casement;
+        private Brivelin.CyAEC.Elements.OpeningConstruction.Casement casement;
 		/// <summary>
 		/// True while the controls are filled from code, so handlers do not treat it as user input.
 		/// </summary>

@@ -3,15 +3,15 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using Infragistics.Win.Misc;
 using Brivelin.CyGUI;
-using Brivelin.CaltaRa;
-using Brivelin.CaltaRa.Collections;
-using Brivelin.CaltaRa.Materials;
-using Brivelin.CaltaRa.Elements;
-using Brivelin.CaltaRa.Elements.OpeningConstruction;
+using Brivelin.CyAEC;
+using Brivelin.CyAEC.Collections;
+using Brivelin.CyAEC.Materials;
+using Brivelin.CyAEC.Elements;
+using Brivelin.CyAEC.Elements.OpeningConstruction;
 
-using Brivelin.CaltaRa.Controls.OpeningConstruction;
+using Brivelin.CyAEC.Controls.OpeningConstruction;
 
-namespace Brivelin.CaltaRa.Controls.OpeningConstruction
+namespace Brivelin.CyAEC.Controls.OpeningConstruction
 {
 	/// <summary>
 	/// Allows editing of filling parameters of a casement.
@@ -147,7 +147,7 @@ namespace Brivelin.CaltaRa.Controls.OpeningConstruction
 			string filling_text;
 			if (this.casement.Filling == null)
 				filling_text = ResourceHelper.GetString( A.PP.L(0x3f73) );
-			else if (this.casement.Filling is Brivelin.CaltaRa.Elements.OpeningConstruction.FillingSolid )
+			else if (this.casement.Filling is Brivelin.CyAEC.Elements.OpeningConstruction.FillingSolid )
 			{
 				filling_text = ResourceHelper.GetString( A.PP.L(0x3fd0) );
 			}
@@ -206,8 +206,8 @@ namespace Brivelin.CaltaRa.Controls.OpeningConstruction
 		#endregion
 	
 		#region variables
-		private Brivelin.CaltaRa.Elements.OpeningConstruction.OpeningConstructionProperties constructionProperties;
-		private Brivelin.CaltaRa.Elements.OpeningConstruction.Casement casement;
+		private Brivelin.CyAEC.Elements.OpeningConstruction.OpeningConstructionProperties constructionProperties;
+		private Brivelin.CyAEC.Elements.OpeningConstruction.Casement casement;
 		private CasementFillingControl fillingControl;
 		#endregion
 	}

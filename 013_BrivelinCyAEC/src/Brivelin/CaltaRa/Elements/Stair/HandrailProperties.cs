@@ -3,7 +3,7 @@ using System.Runtime.Serialization;
 
 using Brivelin.CyGUI.Base;
 
-namespace Brivelin.CaltaRa.Elements.Stair
+namespace Brivelin.CyAEC.Elements.Stair
 {
     /// <summary>
     /// Klasse zum Ablegen, austauschen und clonen der Handlaufdaten der StairHandrails

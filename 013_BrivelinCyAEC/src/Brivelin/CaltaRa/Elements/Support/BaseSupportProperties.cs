@@ -11,13 +11,13 @@ using Brivelin.CyMath.Collections;
 
 using Brivelin.CyCore;
 
-using Brivelin.CaltaRa;
-using Brivelin.CaltaRa.Materials;
+using Brivelin.CyAEC;
+using Brivelin.CyAEC.Materials;
 
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
 
-namespace Brivelin.CaltaRa.Elements.Support
+namespace Brivelin.CyAEC.Elements.Support
 {
     /// <summary>
     /// Grundeigenschaften der Stuetzen

@@ -19,9 +19,9 @@ using Brivelin.CyNcStruct.Meta;
 using Brivelin.CyNcStruct.Rendering;
 using Brivelin.CyNcStruct.Proxy;
 
-using Brivelin.CaltaRa.Model.BTerrain;
+using Brivelin.CyAEC.Model.BTerrain;
 
-namespace Brivelin.CaltaRa.Elements.Terrain {
+namespace Brivelin.CyAEC.Elements.Terrain {
 	#region TerrainFormHeightLine
 	/// <summary>
 	/// Terrain shaper that turns a polyline of height points into a smoothed curve; its settings

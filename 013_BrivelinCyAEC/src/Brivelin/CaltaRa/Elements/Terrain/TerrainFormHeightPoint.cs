@@ -19,9 +19,9 @@ using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Rendering;
 using Brivelin.CyNcStruct.Proxy;
 
-using Brivelin.CaltaRa.Model.BTerrain;
+using Brivelin.CyAEC.Model.BTerrain;
 
-namespace Brivelin.CaltaRa.Elements.Terrain {
+namespace Brivelin.CyAEC.Elements.Terrain {
 	#region TerrainFormHeightPoint
 	/// <summary>
 	/// Terrain shaper for a single height point, drawn in plan as a height label above an X marker.

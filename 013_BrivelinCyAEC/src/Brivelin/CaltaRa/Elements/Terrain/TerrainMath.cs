@@ -8,7 +8,7 @@ using Brivelin.CyMath.Collections.Geo3D;
 using Brivelin.CyMath.Base;
 using Brivelin.PrilaZo;
 
-namespace Brivelin.CaltaRa.Elements.Terrain
+namespace Brivelin.CyAEC.Elements.Terrain
 {
     /// <summary>
     /// Zusaetzliche Mathematische Funktionen zum Umgang mit dem Terrain

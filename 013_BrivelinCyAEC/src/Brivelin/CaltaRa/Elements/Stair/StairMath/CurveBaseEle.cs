@@ -5,7 +5,7 @@ using Brivelin.CyMath.Collections;
 
 
 
-namespace Brivelin.CaltaRa.Elements.Stair.StairMath
+namespace Brivelin.CyAEC.Elements.Stair.StairMath
 {
 	/// <summary>Base element of closed algebraic lines.</summary>
 	public class CurveBaseEle

@@ -1,7 +1,7 @@
 using System;
 using System.Collections;
 
-namespace Brivelin.CaltaRa.Elements.Stair.StairMath
+namespace Brivelin.CyAEC.Elements.Stair.StairMath
 {
     /// <summary>
     /// Untyped CollectionBase list of curve elements; the typed members only cast, so an element of
