@@ -4,20 +4,11 @@ using System.Collections;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Events;
-using Brivelin.CyCore.StringResources;
-using Brivelin.CyCore.ExceptionAndLogging;
 
 using Brivelin.PrilaZo;
 
-using Brivelin.CyCatalog.MatDefs;
-using Brivelin.CyCatalog.CodeDefaultCatalogs;
-using Brivelin.CyCatalog.FoldersAndRoots;
-using Brivelin.CatalogServices;
-using Brivelin.CyCatalog.Outline;
 using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
-using Brivelin.CyGui.CylShapes.Pictures.IO;
 using Brivelin.CyMath;
 
 using Brivelin.CyAEC.Model;
@@ -27,21 +18,8 @@ using Brivelin.CyAEC.Settings;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Collections;
-using Brivelin.CyAEC.DesignTypes;
 using Brivelin.CyAEC.Elements.Roof;
-using Brivelin.CyAEC.Project;
-using Brivelin.CyAEC.UnitsConversion;
 
-using Brivelin.CyAEC.Interfaces;
-using Brivelin.CyAEC.ExceptionAndLogging;
-using Brivelin.CyAEC.Properties;
-using Brivelin.CyNcStruct.Analysis;
-using Brivelin.CyNcStruct.Environ;
-using Brivelin.CyNcStruct.Elements;
-using Brivelin.CyNcStruct.Elements.Abstract;
-using Brivelin.CyNcStruct.Tools.ExtCalc;
-using Brivelin.CyNcStruct.Elements.Bars;
-using Brivelin.CyAEC.ProjectStandard;
 using Brivelin.CyAEC.Elements.Terrain;
 
 namespace Brivelin.CyAEC

@@ -3,7 +3,6 @@ using System.Collections;
 using System.Windows.Forms;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.IO;
 using Brivelin.CyMath;
 using Brivelin.CySolid;
 
@@ -17,12 +16,7 @@ using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Materials;
-using Brivelin.CyAEC.Era;
-using Brivelin.CyAEC.Utils;
-using Brivelin.CyAEC.Dimensioning;
 using Brivelin.CyAEC.Settings;
-using Brivelin.CyAEC.IO;
-using Brivelin.CySolid.Csg;
 
 
 

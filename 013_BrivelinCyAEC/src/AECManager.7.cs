@@ -1,24 +1,12 @@
 namespace Brivelin.CyAEC
 {
-    using Brivelin.CyAEC.CWAFG;
-    using Brivelin.CyAEC.EC;
     using Brivelin.CyAEC.Elements;
-    using Brivelin.CyAEC.Elements.Properties;
     using Brivelin.CyAEC.Elements.Roof;
-    using Brivelin.CyAEC.Elements.Stairs;
     using Brivelin.CyAEC.Elements.Wall;
-    using Brivelin.CyAEC.EnergyAnalysis;
-    using Brivelin.CyAEC.Fittings;
-    using Brivelin.CyAEC.Fittings.Catalog;
     using Brivelin.CyAEC.Model;
-    using Brivelin.CyAEC.Utility;
-    using Brivelin.CyAEC.Utility.StoreyExternaliser;
     using Brivelin.CyCatalog;
-    using Brivelin.CyCatalog.Collections;
-    using Brivelin.CyCatalog.GUI;
     using Brivelin.CyCore;
     using Brivelin.CyCore.Collections;
-    using Brivelin.CyCore.Utilities;
     using Brivelin.CyGUI;
     using Brivelin.CyMath;
     using Brivelin.CyMath.Geo2D;

@@ -4,31 +4,21 @@ using System.Windows.Forms;
 
 using Brivelin.PrilaZo;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Util;
 using Brivelin.CyCore.Collections;
 
 using Brivelin.CyMath;
 
 using Brivelin.CySolid;
-using Brivelin.CySolid.Util;
 using Brivelin.CySolid.Collections;
 
-using Brivelin.MeltaBex.UI;
 
 using Brivelin.CyGUI;
-using Brivelin.CyGUI.Util;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyGUI.Drawing.PrimitiveDraw;
-using Brivelin.CyGUI.UI;
-using Brivelin.CyGUI.Localization;
-using Brivelin.CyGUI.UI.Shell;
 using Brivelin.CyGUI.Base;
 
 using Brivelin.CyAEC.Model;
-using Brivelin.CyAEC.Util;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Terrain;
-using Brivelin.CyAEC.Services;
 
 using Brivelin.CyCatalog;
 

@@ -4,54 +4,33 @@ using System.IO;
 using System.Threading;
 
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Elements.BarArrangement;
-using Brivelin.CyAEC.Elements.Tree;
 using Brivelin.CyAEC.Materials;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyAEC.Elements.InternalCladding;
 using Brivelin.CyAEC.Elements.Terrain;
-using Brivelin.CyAEC.Elements.BarArrangement.Beams;
-using Brivelin.CyAEC.Commands.Core.Wall;
 using Brivelin.CyAEC.Settings;
 using Brivelin.CyAEC.Elements.Layer;
 using Brivelin.CyAEC.Elements.OpeningConstruction;
-using Brivelin.CyAEC.Elements.Opening;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Catalog;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Document;
-using Brivelin.CyCore.Elements;
-using Brivelin.CyCore.Symbols;
-using Brivelin.CyCore.Symbols.Plan;
 using Brivelin.CyCore.Text;
 
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Transformations;
 
 using Brivelin.CyNcStruct;
 
 using Brivelin.CySolid;
-using Brivelin.CySolid.Elements;
 
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.Geo2D;
-using Brivelin.PrilaZo.GuiUtil;
 using Brivelin.PrilaZo.IO;
-using Brivelin.PrilaZo.IO.AdditionalInfo;
-using Brivelin.PrilaZo.IO.OtherFormats;
-using Brivelin.PrilaZo.Licensing;
-using Brivelin.PrilaZo.Reflection;
 
 using Brivelin.CyCatalog;
-using Brivelin.CyCatalog.FileTypes;
 
-using Brivelin.CyAEC.Elements.OpeningConstruction.CustomInset;
-using Brivelin.CyAEC.Elements.Layer.Profiles;
 
 namespace Brivelin.CyAEC
 {

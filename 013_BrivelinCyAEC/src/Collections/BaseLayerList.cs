@@ -2,12 +2,8 @@ namespace Brivelin.CyAEC.Collections
 {
 	using System;
 	using Brivelin.PrilaZo;
-	using Brivelin.CyMath.Primitives;
 	using Brivelin.CyCore.Collections;
 	using Brivelin.CyAEC.Elements;
-	using Brivelin.CyAEC.Elements.PlacedElems;
-	using Brivelin.CyAEC.Collections.PlacedElemsCollection;
-	using Brivelin.CyAEC.Catalog;
 	using Brivelin.CyAEC.Elements.Layer;
 	using obj = System.Object;
 	using al = System.Collections;

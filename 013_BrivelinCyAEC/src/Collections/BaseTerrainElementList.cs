@@ -1,7 +1,6 @@
 using System;
 using System.Runtime.CompilerServices;
 using Brivelin.CyAEC.Elements.Terrain;
-using Brivelin.CyAEC.Resources.Languages;
 using Brivelin.PrilaZo;
 using NineRays.Obfuscator;
 

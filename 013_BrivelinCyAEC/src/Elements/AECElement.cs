@@ -5,8 +5,6 @@ namespace Brivelin.CyAEC.Elements
 	 using System.Runtime.Serialization;
 	 using System.Security.Permissions;
 	 using Brivelin.PrilaZo;
-	 using Brivelin.CyCatalog.Public;
-	 using Brivelin.CyGUI.Complex.Forms;
 	 using Brivelin.CyCore;
 	 using UndoMode = Brivelin.CyCore.Document.UndoMode;
 	 using Brivelin.CyCore.Collections;
@@ -22,8 +20,6 @@ namespace Brivelin.CyAEC.Elements
 	 using Brivelin.CyAEC.Model;
 		  using Brivelin.CyAEC.Elements;
 	 using Infragistics.Win.UltraWinTree;
-	 using Brivelin.CyAEC.Model.Attributes;
-	 using Brivelin.CyAEC.Model.Properties;
 	#endregion
 
 	/// <summary>

@@ -11,7 +11,6 @@ using Brivelin.CyMath.Geo2D;
 using Brivelin.PrilaZo;
 
 using Brivelin.CyAEC.Model;
-using Brivelin.CyAEC.Elements.Structs;
 
 namespace Brivelin.CyAEC.Elements
 {

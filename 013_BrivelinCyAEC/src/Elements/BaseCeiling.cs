@@ -14,7 +14,6 @@ using Brivelin.CyMath.Collections;
 
 using Brivelin.CySolid;
 
-using Brivelin.CyGUI.Forms;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
 
@@ -25,15 +24,10 @@ using Brivelin.CyCore.V2D;
 using Brivelin.MeltaBex.Public;
 
 using Brivelin.CyAEC.Model;
-using Brivelin.CyAEC.Interface;
 using Brivelin.CyAEC.Collections;
-using Brivelin.CyAEC.Helper;
-using Brivelin.CyAEC.Interface.Helper;
-using Brivelin.CyAEC.Constants;
 
 using Brivelin.CyAEC.Elements.Layer;
 using Brivelin.CyAEC.Elements.Energy.Enev;
-using Brivelin.CyAEC.Elements.Material;
 using Brivelin.CyAEC.Elements.Ceiling;
 
 namespace Brivelin.CyAEC.Elements

@@ -19,15 +19,12 @@ using Brivelin.CyCore.Quantities;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyAEC.Collections;
-using Brivelin.CyAEC.Constructive;
-using Brivelin.CyAEC.Constructive.Levels;
 using Brivelin.CyAEC.Materials;
 using Brivelin.CyAEC.Model;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
 using Brivelin.CyAEC.Elements.Roof;
-using Brivelin.CyAEC.Shapes;
 
 namespace Brivelin.CyAEC.Elements
 {

@@ -16,28 +16,19 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Geometry;
 using Brivelin.CyCore.Serialization;
 using Brivelin.CyCore.V2D;
 using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
 using Brivelin.MeltaBex.Public;
 using Brivelin.MeltaBex.Collections;
-using Brivelin.CyAEC.Base;
-using Brivelin.CyAEC.Base.Collections;
 using Brivelin.CyAEC.Resources;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Elements.Pages;
 using Brivelin.CyAEC.Elements.Openings;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Elements.Energy.Enev;
-using Brivelin.CyAEC.Elements.Collections;
-using Brivelin.CyAEC.Tools.Openings;
 using Brivelin.CyAEC.Materials;
-using Brivelin.CyAEC.Quantities;
-using Brivelin.CyAEC.Quantities.Collections;
-using Brivelin.CyAEC.Preview;
 
 
 namespace Brivelin.CyAEC.Elements

@@ -13,19 +13,15 @@ using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyCore.Dialog;
 using Brivelin.CyAEC.Elements.Layer;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CySolid;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyAEC.Materials;
 using Brivelin.CyAEC.Model;
-using Brivelin.CyAEC.Shared;
 
 using GarmeZo;
 
-using Brivelin.CyGUI.Dialog;
-using Brivelin.CyGUI.Visu;
 
 namespace Brivelin.CyAEC.Elements
 {

@@ -13,14 +13,6 @@ using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyAEC.Collections;
-using Brivelin.CySolid3D;
-using Brivelin.CySolid3D.Base;
-using Brivelin.CySolid3D.Base.Geo;
-using Brivelin.CySolid3D.Base.Geo.IntSurface;
-using Brivelin.CySolid3D.Base.Geo.OBRep;
-using Brivelin.CySolid3D.Base.Geo.SolidSurface;
-using Brivelin.CySolid3D.Modeler.Construct;
-using Brivelin.CySolid3D.Base.FoilLib;
 using Brivelin.CyAEC.Elements.Openings;
 using Brivelin.MeltaBex;
 

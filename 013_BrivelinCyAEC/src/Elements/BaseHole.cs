@@ -9,7 +9,6 @@ using Brivelin.CyCore.Views;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Elements.Openings;
-using Brivelin.CyAEC.Dialogs.Props;
 
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;

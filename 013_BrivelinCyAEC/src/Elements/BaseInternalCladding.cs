@@ -7,7 +7,6 @@ using System.Runtime.Serialization;
 using Brivelin.CyCore;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath;
-using Brivelin.CyMath.Util;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;

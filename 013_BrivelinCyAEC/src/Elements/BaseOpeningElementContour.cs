@@ -3,7 +3,6 @@ using System.Runtime.Serialization;
 
 using Brivelin.CyCore;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Dialogs;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.PrilaZo;

@@ -14,7 +14,6 @@ namespace Brivelin.CyAEC.Elements
   using Brivelin.CyMath.Geo3D;
   using Brivelin.CySolid;
   using Brivelin.MeltaBex.Public;
-  using Brivelin.MeltaBex.Util;
   using Brivelin.CyAEC.Elements.Support;
   using Brivelin.CyAEC.Materials;
   using Brivelin.PrilaZo.Attributes;

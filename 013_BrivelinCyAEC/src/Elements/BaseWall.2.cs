@@ -3,13 +3,11 @@ using System.Collections;
 using System.Collections.Generic;
 
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Editors;
 
 using Brivelin.CyCore;
 using Brivelin.CyCatalog;
 using Brivelin.CyCore.Editing;
 using Brivelin.CyCore.Editing.AssignProperties;
-using Brivelin.CyCore.Commands;
 using Brivelin.CyCore.Quantities;
 
 using Brivelin.CyNcStruct;

@@ -16,10 +16,6 @@ using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
 using Brivelin.CyNcStruct;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyMath.Light;
-using Brivelin.CyAEC.StyleEditor;
-using Brivelin.CyAEC.Editing;
-using Brivelin.CyCore.Options.Settings.Types;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyCore.Editing;
 

@@ -5,24 +5,16 @@ using Infragistics.Win;
 using Infragistics.Win.UltraWinEditors;
 
 using Brivelin.CyAEC.Collections;
-using Brivelin.CyAEC.Dialogs.CreateObjects;
-using Brivelin.CyAEC.Edit;
 using Brivelin.CyAEC.Elements.Wall;
-using Brivelin.CyAEC.Geometry;
 using Brivelin.CyAEC.Materials;
 using Brivelin.CyAEC.Model;
-using Brivelin.CyAEC.Properties;
 using BS = Brivelin.CyAEC.Properties.BasicSurfacing;
 using Op = Brivelin.CyAEC.Properties.Opening;
 
-using Brivelin.CyCatalog.Public;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Editing.AssignProperties;
-using Brivelin.CyCore.Editing.Intersection;
-using Brivelin.CyCore.Editing.Intersection.Shortening;
 using Brivelin.CyCore.Quantities;
-using Brivelin.CyCore.Tasks;
 
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Drawing;
@@ -31,7 +23,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 
-using Brivelin.CyNcStruct.Wall;
 
 using Brivelin.CySolid;
 

@@ -4,7 +4,6 @@
     using Brivelin.CyAEC.Collections;
     using Brivelin.CyAEC.Materials;
     using Brivelin.CyAEC.Model;
-    using Brivelin.CyAEC.Properties;
     using Brivelin.CyAEC.Elements.Energy.Enev;
     using Brivelin.CyAEC.Elements.Layer;
     using Brivelin.CyAEC.Elements.Wall;
@@ -14,20 +13,14 @@
     using Brivelin.CyCore.Editing.AssignProperties;
     using Brivelin.CyCore.Quantities;
     using Brivelin.CyCore.V2D;
-    using Brivelin.CyCore.V3D;
     using Brivelin.CyGUI;
     using Brivelin.CyGUI.Base;
-    using Brivelin.CyGUI.ControlsEx.V2D;
-    using Brivelin.CyGUI.ControlsEx.V3D;
     using Brivelin.CyGUI.Drawing;
-    using Brivelin.CyGUI.Forms;
-    using Brivelin.CyGUI.PropertyGrids;
     using Brivelin.CyMath;
     using Brivelin.CyMath.Collections;
     using Brivelin.CyMath.Geo2D;
     using Brivelin.CyMath.Geo3D;
     using Brivelin.PrilaZo;
-    using Brivelin.MeltaBex.AEC.Walls;
     using Brivelin.MeltaBex.Public;
 
 namespace Brivelin.CyAEC.Elements

@@ -14,39 +14,20 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Editing;
 using Brivelin.CyCore.Editing.AssignProperties;
-using Brivelin.CyCore.Elements;
 using Brivelin.CyCore.Quantities;
 using Brivelin.CyCore.Sections;
-using Brivelin.CyCore.Visualize;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Geo3D.Collections;
-using Brivelin.CyMath.Geo3D.Curves;
-using Brivelin.CyMath.Geo3D.Surfaces;
 using Brivelin.CySolid;
 using Brivelin.PrilaZo;
-using Brivelin.CyVis;
-using Brivelin.CyVis.Core;
-using Brivelin.CyVis.Core.Tools;
-using Brivelin.CyVis.Core.Views;
-using Brivelin.CyVis.Handles;
-using Brivelin.CyVis.Section;
-using Brivelin.CyVis.Tools;
 
 using Brivelin.CyAEC.Collections;
-using Brivelin.CyAEC.Editing;
-using Brivelin.CyAEC.Elements.Environment;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Model;
-using Brivelin.CyAEC.Sections;
-using Brivelin.CyAEC.Specialized.BaseWallPatterns;
-using Brivelin.CyAEC.Undo;
-using Brivelin.CyAEC.Visualize.Data;
-using Brivelin.CyAEC.Visualize;
 
 namespace Brivelin.CyAEC.Elements
 {

@@ -6,10 +6,8 @@ using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Constraint;
 using Brivelin.CyCore.Editing.AssignProperties;
 using Brivelin.CyCore.Quantities;
-using Brivelin.CyCore.IfcCore;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
@@ -21,7 +19,6 @@ using Brivelin.CyAEC.Elements.Layer;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Materials;
 using Brivelin.CyAEC.Model;
-using Brivelin.CyAEC.Elements.Energy.Shading;
 using Brivelin.CyGUI;
 
 namespace Brivelin.CyAEC.Elements

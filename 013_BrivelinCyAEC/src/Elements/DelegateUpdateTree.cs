@@ -1,5 +1,4 @@
 namespace Brivelin.CyAEC.Elements {
-    using Brivelin.CyCore.Document;
     
     
     /// <summary>

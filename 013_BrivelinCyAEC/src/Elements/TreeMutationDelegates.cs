@@ -1,6 +1,4 @@
 using Brivelin.CyCore;
-using Brivelin.CyCore.BFoils;
-using Brivelin.CyCore.Document;
 using Brivelin.CyCore.UndoRedo;
 using Brivelin.MeltaBex;
 

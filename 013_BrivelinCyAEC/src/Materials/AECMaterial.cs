@@ -14,7 +14,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.IO;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.Globalization;
-using Brivelin.CyGUI.ComponentModel;
 using Brivelin.CyCore;
 using Brivelin.CyAEC.Collections;
 using YL = A;

@@ -8,7 +8,6 @@ using Brivelin.PrilaZo.IO;
 using Brivelin.CyGUI;
 using Brivelin.PrilaZo;
 using Brivelin.CyCore;
-using Brivelin.CyAEC.ObjectDB;
 
 namespace Brivelin.CyAEC.Materials
 {

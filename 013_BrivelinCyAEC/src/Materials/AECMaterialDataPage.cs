@@ -7,7 +7,6 @@ namespace Brivelin.CyAEC.Materials
 
 	using Infragistics.Win.Misc;
 	
-	using Brivelin.CyMath.Constants;
 	using Brivelin.CyCore;
 
 	using Brivelin.PrilaZo;

@@ -7,7 +7,6 @@ namespace Brivelin.CyAEC.Materials {
     using Brivelin.CyAEC;
     using Brivelin.CyAEC.Collections;
     using Brivelin.CyCore;
-    using Brivelin.CyCore.Attr;
     using Brivelin.PrilaZo;
     using Brivelin.MeltaBex;
     

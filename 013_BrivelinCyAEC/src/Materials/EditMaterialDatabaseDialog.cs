@@ -4,8 +4,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Dialog;
-using Brivelin.CyGUI.Widgets;
 using Brivelin.CyAEC;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinTree;

@@ -1,16 +1,12 @@
-using Brivelin.CyGUI.Collections;
 using Brivelin.PrilaZo.Collections;
-using Brivelin.PrilaZo.Language;
 using Brivelin.CyMath;
 using Brivelin.CyCore;
 using Brivelin.MeltaBex.Collections;
 using Brivelin.MeltaBex.Public;
-using Brivelin.CyAEC.Elements.CarryingSystems;
 using Brivelin.CyAEC.Elements.OpeningConstruction;
 using Brivelin.CyAEC.Elements.Openings;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Elements.Layer;
-using Brivelin.CyAEC.Elements.Builders;
 
 namespace Brivelin.CyAEC.Materials
 {

@@ -1,8 +1,6 @@
 using System;
-using Brivelin.CyGUI.Collections;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Collections;
-using Brivelin.PrilaZo.Language;
 using Brivelin.CyCore;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;

@@ -3,7 +3,6 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 using Brivelin.CyGUI;
-using Brivelin.CyGUI.Widgets;
 using Brivelin.CyAEC.Collections;
 
 namespace Brivelin.CyAEC.Materials

@@ -2,13 +2,10 @@ using System;
 using System.Runtime.Serialization;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Interface;
 using Brivelin.CyCatalog;
-using Brivelin.CyGeometry;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.PrilaZo;
-using Brivelin.CyNcStruct.Model;
 
 namespace Brivelin.CyAEC.Model
 {

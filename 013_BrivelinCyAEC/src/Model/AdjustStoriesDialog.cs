@@ -5,13 +5,10 @@ using System.ComponentModel;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyCatalog.Utility;
-using Brivelin.CyGUI.WinForms;
 using Brivelin.CyAEC.Collections;
 using UEW = Infragistics.Win.UltraWinEditors;
 using Infragistics.Win;
 using Brivelin.CyCore;
-using Brivelin.CyNcStruct.Model;
 
 namespace Brivelin.CyAEC.Model
 {

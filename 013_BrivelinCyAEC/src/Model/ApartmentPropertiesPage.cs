@@ -1,8 +1,6 @@
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyCore;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.WinForms;
-using Brivelin.MeltaBex.Model;
 using Infragistics.Win.UltraWinTree;
 using System;
 using System.ComponentModel;

@@ -9,7 +9,6 @@ using Brivelin.CyCore.UndoRedo;
 using Brivelin.CyCore.Collections;
 
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Elements.Structs;
 using Brivelin.CyAEC.Collections;
 
 namespace Brivelin.CyAEC.Model

@@ -6,10 +6,7 @@ using System.Runtime.Serialization;
 
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Document;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyGUI.Model;
-using Brivelin.CyGUI.Windows;
 
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;

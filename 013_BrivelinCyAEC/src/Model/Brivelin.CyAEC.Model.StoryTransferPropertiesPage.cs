@@ -5,10 +5,8 @@ using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
 
-using Brivelin.CyAEC.ActionModel;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Model;
 using Brivelin.CyCore.Settings;
 using Brivelin.CyGUI.Base;
 using Infragistics.Win.Misc;

@@ -3,8 +3,6 @@ using System.ComponentModel;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyCatalog.Utility;
-using Brivelin.CyGUI.WinForms;
 
 namespace Brivelin.CyAEC.Model
 {

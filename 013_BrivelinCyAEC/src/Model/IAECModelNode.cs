@@ -1,13 +1,10 @@
-using Brivelin.PrilaZo.Language;
 using Brivelin.CyMath;
 using Brivelin.CyCore;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Elements.CarryingSystems;
 using Brivelin.CyAEC.Elements.OpeningConstruction;
 using Brivelin.CyAEC.Elements.Openings;
-using Brivelin.CyAEC.Model.Partition;
 
 namespace Brivelin.CyAEC.Model
 {

@@ -4,7 +4,6 @@ using System.Collections;
 using Brivelin.CyCore;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Pages;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 

@@ -7,7 +7,6 @@ using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
 using Brivelin.PrilaZo.IO;
-using Brivelin.CyAEC.Commands;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Collections;

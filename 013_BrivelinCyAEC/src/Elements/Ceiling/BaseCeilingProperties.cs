@@ -9,7 +9,6 @@ using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyGUI.TabPages;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Collections;
@@ -18,7 +17,6 @@ using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Layer;
 using Brivelin.CyAEC.Materials;
-using Brivelin.CyAEC.TabPages;
 
 
 

@@ -11,17 +11,13 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Data;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.TabPages;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.Tools.ButtonGroups;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Ceiling;
-using Brivelin.CyAEC.Cursors;
 using Version = Brivelin.CyCore.Version;
 using Cursor = Brivelin.CyCore.Cursors.Cursor;
 

@@ -1,18 +1,12 @@
 namespace Brivelin.CyAEC.Elements.Chimney
 {
 	using Brivelin.CyAEC.Collections;
-	using Brivelin.CyAEC.Commands;
-	using Brivelin.CyAEC.Dialogs.PropertyPages;
-	using Brivelin.CyAEC.ElementHandling;
 	using Brivelin.CyAEC.Materials;
 	using Brivelin.CyCore;
 	using Brivelin.CyCore.Collections;
-	using Brivelin.CyCore.Dialogs;
-	using Brivelin.CyCore.Dialogs.PropertyPages;
 	using Brivelin.CyCore.Serialization;
 	using Brivelin.CyCore.V2D;
 	using Brivelin.CyGUI.Base;
-	using Brivelin.CyGUI.Dialogs;
 	using Brivelin.CyGUI.Drawing;
 	using Brivelin.CyMath;
 	using Brivelin.CyMath.Collections;

@@ -15,13 +15,10 @@ using Brivelin.MeltaBex.Public;
 
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Collections;
 
 using Brivelin.Preview;
 
 using Brivelin.CyAEC.Elements.Layer;
-using Brivelin.CyAEC.Visus;
-using Brivelin.CyAEC.Support;
 using Brivelin.CyAEC.Materials;
 
 namespace Brivelin.CyAEC.Elements.InternalCladding

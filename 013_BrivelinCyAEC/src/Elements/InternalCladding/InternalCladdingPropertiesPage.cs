@@ -9,9 +9,7 @@ using Brivelin.CyGUI.Controls;
 using Brivelin.CyCore.Graphics3D;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CyMath.Util;
 using Brivelin.MeltaBex;
-using Brivelin.MeltaBex.Data;
 using Infragistics.Win.Misc;
 
 namespace Brivelin.CyAEC.Elements.InternalCladding

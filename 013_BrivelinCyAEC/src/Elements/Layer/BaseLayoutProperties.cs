@@ -13,14 +13,12 @@ namespace Brivelin.CyAEC.Elements.Layer
 	using Brivelin.CyGUI.Base;
 	using Brivelin.CyGUI.Drawing;
 	using Brivelin.PrilaZo;
-	using Brivelin.PrilaZo.Catalog;
 	using Brivelin.PrilaZo.Configuration;
 	using Brivelin.PrilaZo.IO;
 	using Brivelin.CyMath;
 	using Brivelin.CyMath.Geo2D;
 	using Brivelin.CyAEC.Collections;
 	using Brivelin.CyAEC.Materials;
-	using Brivelin.CyAEC.MaterialSupport;
 	using Brivelin.CyAEC.Elements.Wall;
 
 	/// <summary>

@@ -8,7 +8,6 @@ using Brivelin.PrilaZo.Collections;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CyMath.Util;
 using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
 

@@ -4,7 +4,6 @@ using Brivelin.PrilaZo;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Traversal;
 using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
 

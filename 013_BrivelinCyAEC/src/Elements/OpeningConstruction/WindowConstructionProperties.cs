@@ -6,7 +6,6 @@ using Brivelin.PrilaZo;
 using Brivelin.CyMath;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyAEC.Materials;
-using Brivelin.CyAEC.View;
 using Brivelin.CyAEC.Elements;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.Preview;

@@ -1,37 +1,18 @@
 using System;
 using System.Runtime.InteropServices;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Attributes;
-using Brivelin.CyCore.Misc;
-using Brivelin.CyCore.Persistence;
-using Brivelin.CyCore.Projection2D;
 using Brivelin.CyCore.Text;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Base.Controls;
-using Brivelin.CyGUI.Commands;
 using Brivelin.CyGUI.Controls;
-using Brivelin.CyGUI.Controls.FontView;
-using Brivelin.CyGUI.Controls.Group;
-using Brivelin.CyGUI.Forms;
-using Brivelin.CyGUI.Grips;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Math3D;
-using Brivelin.CyMath.Math3DEx;
-using Brivelin.CyMath.MathEx;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.Description;
-using Brivelin.PrilaZo.Diagnostics;
-using Brivelin.PrilaZo.Encoding;
 using Brivelin.PrilaZo.Globalization;
 using Brivelin.PrilaZo.IO;
-using Brivelin.PrilaZo.Persistence;
-using Brivelin.PrilaZo.References;
-using Brivelin.MeltaBex.Drivers;
 using Brivelin.MeltaBex.Public;
 
 

@@ -7,7 +7,6 @@ using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.IO;
 using Brivelin.CyMath;
 using Brivelin.CyGUI.Base;
-using Brivelin.Visualization;
 using Brivelin.CyCatalog;
 
 namespace Brivelin.CyAEC.Elements.Openings

@@ -8,13 +8,10 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.IO;
-using Brivelin.PrilaZo.Design;
 using Brivelin.CyMath;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyCatalog;
-using Brivelin.Visualization;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Common;
 using Brivelin.CyAEC.Materials;
 using Brivelin.Preview;
 

@@ -10,9 +10,7 @@ using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Elements.Layer;
-using Brivelin.CyNcStruct.Elements;
 using Brivelin.CyAEC.Collections;
-using Brivelin.CyNcStruct.Elements.Cylinders;
 
 namespace Brivelin.CyAEC.Elements.Openings
 {

@@ -5,7 +5,6 @@ using System.IO;
 using System.Windows.Forms;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Projection2D;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
@@ -14,7 +13,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.IO;
-using Brivelin.PrilaZo.Description;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
 using Brivelin.Preview;

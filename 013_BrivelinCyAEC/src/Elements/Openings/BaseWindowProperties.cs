@@ -10,7 +10,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.IO;
-using Brivelin.PrilaZo.Description;
 using Brivelin.MeltaBex.Public;
 using Brivelin.Preview;
 

@@ -1,17 +1,10 @@
 using System;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Attributes;
-using Brivelin.CyCore.Projection2D;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.Description;
-using Brivelin.PrilaZo.Encoding;
 using Brivelin.PrilaZo.IO;
-using Brivelin.PrilaZo.Persistence;
-using Brivelin.PrilaZo.Logging;
-using Brivelin.CyMath.Math3D;
 
 
 namespace Brivelin.CyAEC.Elements.Openings

@@ -7,12 +7,7 @@ namespace Brivelin.CyAEC.Elements.Openings
 	using Brivelin.CyGUI;
 	using Brivelin.CyGUI.Base;
 	using Brivelin.CyGUI.Drawing;
-	using Brivelin.CyGUI.Dialogs;
-	using Brivelin.CyGUI.Dialogs.Gizmos;
-	using Brivelin.CyGUI.Views;
-	using Brivelin.CyGUI.Views.Gizmos;
 	 
-	using Brivelin.CySolid.Geom;
 
 	#endregion
 

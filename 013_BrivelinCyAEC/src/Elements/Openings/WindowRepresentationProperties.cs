@@ -7,12 +7,9 @@ using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Traversal;
 using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
-using Brivelin.CySolid.HLRepresentation;
 using Brivelin.CyAEC.Elements.OpeningConstruction;
-using Brivelin.CyAEC.Commands.Undo;
 using Brivelin.CyGUI.Base;
 
 namespace Brivelin.CyAEC.Elements.Openings

@@ -2,8 +2,6 @@ using System;
 using System.Runtime.Serialization;
 
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Base.Managers;
-using Brivelin.CyCore.Materials;
 using Brivelin.CyCore;
 using Brivelin.CyMath;
 using Brivelin.PrilaZo;

@@ -9,7 +9,6 @@ namespace Brivelin.CyAEC.Elements.Roof
 	using Brivelin.CyMath.Collections;
 	using Brivelin.CyMath.Geo2D;
 	using Brivelin.CyMath.Geo3D;
-	using Brivelin.CyMath.Util;
 
 	/// <summary>
 	/// Implementation of a ToolConstraint that allows the insertion of roof elements in <see cref="C1Roofs.GarmeZo" /> elements using the

@@ -6,18 +6,13 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Framework;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Dialog;
-using Brivelin.CyCatalog.Dialog.Section;
 
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Dialog.Roof;
-using Brivelin.CyAEC.Dialog.Structure;
 
 namespace Brivelin.CyAEC.Elements.Roof
 {

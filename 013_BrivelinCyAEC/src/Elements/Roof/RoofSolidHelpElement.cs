@@ -1,15 +1,10 @@
-using Brivelin.CyAEC.Materials.Element;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath;
 using Brivelin.CyNcStruct;
-using Brivelin.CyNcStruct.Soils;
 using AEC.UI.VisualStyles.XPTable.Models;
 using Brivelin.CyAEC.Elements.Wall;
-using Brivelin.CyNcStruct.Roof;
 using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
-using Brivelin.CyAEC.Elements.Door;
-using Brivelin.CyAEC.Sys;
 using Brivelin.CyMath.Geo2D;
 using GarmeZo;
 using Brivelin.CyMath.Geo3D;

@@ -5,17 +5,13 @@ using System.Runtime.Serialization;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Visitor;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.VisitorInternals;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
-using Brivelin.CyGUI.Dialogs.Editors;
 using Brivelin.CyCatalog;
-using Brivelin.CyCatalog.Database;
 using Brivelin.CyAEC.Materials;
 using Brivelin.Preview;
 

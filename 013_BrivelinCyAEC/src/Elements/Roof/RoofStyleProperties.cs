@@ -21,7 +21,6 @@ using Brivelin.CyNcStruct.Solids;
 using Brivelin.CyGUI.Base;
 using Brivelin.Preview;
 using Brivelin.MeltaBex.Public;
-using Brivelin.MeltaBex.Visualization;
 
 namespace Brivelin.CyAEC.Elements.Roof
 {

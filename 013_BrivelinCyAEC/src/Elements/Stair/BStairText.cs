@@ -4,27 +4,16 @@ using System.Runtime.Serialization;
 
 using Brivelin.PrilaZo;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Structure;
-using Brivelin.CyCore.Unit;
-using Brivelin.CyCore.Import;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.MeltaBex;
-using Brivelin.MeltaBex.Data;
-using Brivelin.MeltaBex.Base.Scene;
-using Brivelin.MeltaBex.Base.Scene.Primitives;
-using Brivelin.MeltaBex.Annot.BBText;
 using Brivelin.CyCore.Text;
 
-using Brivelin.CyAEC.Manager;
 using Brivelin.CyAEC.Elements.Stair;
 using Brivelin.CyAEC.Elements.Wall;
-using Brivelin.CyAEC.Elements.Wall.Contour;
-using Brivelin.CyAEC.Elements.Wall.Opening;
-using Brivelin.CyAEC.Elements.Slab;
 
 namespace Brivelin.CyAEC.Elements.Stair
 {

@@ -5,7 +5,6 @@ using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
-using Brivelin.CyCatalog.Instances;
 using Brivelin.CyAEC.Controls;
 using Brivelin.CyAEC.Materials;
 using Brivelin.CyAEC.Model;

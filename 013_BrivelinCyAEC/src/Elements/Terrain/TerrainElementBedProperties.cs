@@ -3,20 +3,15 @@ using Brivelin.CyCatalog;
 using Brivelin.CyCore;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyGUI.Presentation;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.PP;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.Presentation;
 using Brivelin.PrilaZo.Serialization;
-using Brivelin.PrilaZo.Xml;
 using Brivelin.Preview;
 using Brivelin.PrilaZo;
 using Brivelin.CyAEC.Materials;
 using System.Runtime.Serialization;
-using Brivelin.GenericExtensions;
 
 namespace Brivelin.CyAEC.Elements.Terrain
 {

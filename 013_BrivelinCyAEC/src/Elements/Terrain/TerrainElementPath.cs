@@ -6,23 +6,17 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyGUI.Presentation;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.PP;
-using Brivelin.PrilaZo.Presentation;
 using Brivelin.PrilaZo.Serialization;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex.Public;
-using Brivelin.MeltaBex.Scene;
-using Brivelin.MeltaBex.Scene.BasicNodes;
 using Brivelin.Preview;
 using Brivelin.CyAEC.Materials;
 using System.Runtime.Serialization;
-using Brivelin.GenericExtensions;
 using System.Collections.Generic;
 
 namespace Brivelin.CyAEC.Elements.Terrain

@@ -3,18 +3,15 @@ using Brivelin.CyCore;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
-using Brivelin.CyMath.Algorithms;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.DataStructure;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyAEC.Materials;
 using Brivelin.CyAEC.Elements.Terrain;
 using Brivelin.Preview;
 using Brivelin.CyApp;
-using Brivelin.CyAEC.Elements.Roofs;
 
 namespace Brivelin.CyAEC.Elements.Terrain
 {

@@ -8,13 +8,11 @@ using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Algorithms;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyAEC.Elements.Terrain;
 using Brivelin.CyAEC.Materials;
 using Brivelin.CyApp;
-using Brivelin.CyAEC.Elements.Roofs;
 
 namespace Brivelin.CyAEC.Elements.Terrain
 {

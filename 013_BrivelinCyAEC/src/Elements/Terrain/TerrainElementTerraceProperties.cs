@@ -3,7 +3,6 @@ using Brivelin.CyCore;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
-using Brivelin.CyMath.Algorithms;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
@@ -13,7 +12,6 @@ using Brivelin.CyAEC.Materials;
 using Brivelin.CyAEC.Elements.Terrain;
 using Brivelin.Preview;
 using Brivelin.CyApp;
-using Brivelin.CyAEC.Elements.Roofs;
 
 namespace Brivelin.CyAEC.Elements.Terrain
 {

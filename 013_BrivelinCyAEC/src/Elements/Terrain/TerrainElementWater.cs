@@ -5,7 +5,6 @@ using System.Runtime.Serialization;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyCore;
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.V3D;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
@@ -14,7 +13,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.MeltaBex.Public;
 using Brivelin.MeltaBex;
-using Brivelin.PrilaZo.Logging;
 using Brivelin.CyAEC.Materials;
 
 

@@ -29,7 +29,6 @@ namespace Brivelin.CyAEC.Elements.Terrain
 	using Brivelin.CyMath.Collections;
 	
 	// CyAEC...
-	using Brivelin.CyAEC.UI.Dialogs.Tabs;
     using Brivelin.CyAEC.Model.BTerrain;
 
 	/// <summary>

@@ -11,7 +11,6 @@ namespace Brivelin.CyAEC.Elements.Terrain
 	
 	// CyGUI...
 	using Brivelin.CyGUI.Base;
-	using Brivelin.CyGUI.Base.Controls;
 	using Brivelin.CyGUI.Drawing;
 
 	// .NET usings
@@ -26,7 +25,6 @@ namespace Brivelin.CyAEC.Elements.Terrain
     using Brivelin.CyMath.Geo2D;
 
 	// CyAEC...
-	using Brivelin.CyAEC.UI.Dialogs.Tabs;
     using Brivelin.CyAEC.Model.BTerrain;
 
 	/// <summary>

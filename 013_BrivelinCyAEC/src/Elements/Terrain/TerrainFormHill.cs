@@ -11,15 +11,10 @@ namespace Brivelin.CyAEC.Elements.Terrain
 
 	using Brivelin.Preview;
 
-	using Brivelin.CyCatalog.Data;
 	using Brivelin.CyCore;
-	using Brivelin.CyCore.Base;
 	using Brivelin.CyCore.V2D;
 	using Brivelin.CyGUI.Base;
-	using Brivelin.CyGUI.Docking;
 	using Brivelin.CyGUI.Drawing;
-	using Brivelin.CyGUI.Forms;
-	using Brivelin.CyGUI.Utility;
 	using Brivelin.CyMath;
 	using Brivelin.CyMath.Collections;
 	using Brivelin.CyMath.Geo2D;
@@ -29,10 +24,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 	using Brivelin.PrilaZo.Collections;
 	using Brivelin.PrilaZo.Configuration;
 	using Brivelin.PrilaZo.Serialization;
-	using Brivelin.MeltaBex.Base;
-	using Brivelin.MeltaBex.Extended;
 
-	using Brivelin.CyAEC.Extended3D;
 	using Brivelin.CyAEC.Model.BTerrain;
 
 	/// <summary>

@@ -13,7 +13,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyCore;
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.V3D;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CySolid;
@@ -21,7 +20,6 @@ using Brivelin.MeltaBex.Public;
 
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Model.BTerrain;
-using Brivelin.CyAEC.Model.BEnvironment;
 
 namespace Brivelin.CyAEC.Elements.Terrain
 {

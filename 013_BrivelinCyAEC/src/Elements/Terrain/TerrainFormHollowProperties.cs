@@ -11,7 +11,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.Serialization;
 using Brivelin.CyCore;
-using Brivelin.CyCore.IO;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.MeltaBex;

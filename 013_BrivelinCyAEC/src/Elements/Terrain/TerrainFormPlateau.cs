@@ -14,10 +14,8 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CySolid;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.MVC;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
-using Brivelin.DocStatist;
 using Brivelin.Preview;
 using INV = Brivelin.CyGUI.Base.IControlNameValue;
 

@@ -10,12 +10,9 @@ using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CySolid.Visu;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.Localization;
 using Brivelin.MeltaBex.Public;
-using Brivelin.Localization;
 using Brivelin.Preview;
 
 using CODE = Brivelin.PrilaZo.Serialization.NonSerializedAttribute;

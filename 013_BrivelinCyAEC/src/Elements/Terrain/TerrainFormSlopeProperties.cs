@@ -1,7 +1,6 @@
 using System;
 using System.Drawing;
 using System.Runtime.Serialization;
-using Brivelin.CyAEC.Elements.Base;
 using Brivelin.CyAEC.Model.BTerrain;
 using Brivelin.CyCore;
 using Brivelin.CyGUI.Base;

@@ -22,12 +22,10 @@ using Brivelin.CyAEC.Materials;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Elements.Layer;
-using Brivelin.CyAEC.Elements.FloorStory;
 using Brivelin.Preview;
 using Brivelin.MeltaBex.Public;
 
 
-using Brivelin.CyAEC.Elements.SolidTools;
 
 namespace Brivelin.CyAEC.Elements.Wall
 {

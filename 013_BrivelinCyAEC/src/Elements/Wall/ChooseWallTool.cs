@@ -1,7 +1,6 @@
 using Brivelin.PrilaZo;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Snap;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
@@ -9,7 +8,6 @@ using Brivelin.CyAEC.Elements;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyAEC.Elements.Openings;
 using Brivelin.CyAEC.Collections;
-using Brivelin.CyAEC.Commands;
 
 namespace Brivelin.CyAEC.Elements.Wall {
   /// <summary>

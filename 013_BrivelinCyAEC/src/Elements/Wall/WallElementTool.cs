@@ -10,16 +10,13 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Windows.Forms;
 
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Widgets;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.Snap;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Collections;
 
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Design;
 
 using Brivelin.MeltaBex.Public;
 using AECRes = A.PP.P;

@@ -1,14 +1,8 @@
 using Infragistics.Win;
-using Brivelin.CyCore.Services;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CyMath.Statics2D;
 using Brivelin.PrilaZo;
-using Brivelin.CyAEC.Catalogs;
-using Brivelin.CyAEC.Elements.Door;
 using Brivelin.CyAEC.Elements.Roof;
-using Brivelin.CyAEC.Elements.Slab;
-using Brivelin.CyAEC.Elements.Window;
 
 namespace Brivelin.CyAEC.Elements.Wall
 {

@@ -3,14 +3,9 @@ using Brivelin;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyCore;
-using Brivelin.CyInterface;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.MeltaBex;
-using Brivelin.MeltaBex.Rendering;
-using Brivelin.CyAEC.Approval;
-using Brivelin.CyAEC.Approval.Wall;
-using Brivelin.CyAEC.Request;
 using Elevation = Brivelin.CyMath.Geo2D.Elevation;
 
 namespace Brivelin.CyAEC.Elements.Wall

@@ -3,8 +3,6 @@ using System.Linq;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyCore;
-using Brivelin.CyCore.WallProperties;
-using Brivelin.CyMath.Geometry;
 using LineIntersectionResult = Brivelin.CyMath.Geo2D.Intersection2.LineIntersectionResult;
 using LineIntersectionType = Brivelin.CyMath.Geo2D.Intersection2.LineIntersectionType;
 

@@ -2,14 +2,11 @@ using System;
 using Brivelin.CyCore;
 using Brivelin.CyMath;
 using Brivelin.MeltaBex;
-using Brivelin.CyMath.Shapes;
 using Brivelin.PrilaZo;
 using Brivelin.CyAEC.Collections;
-using Brivelin.CyAEC.Shapes;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyCatalog;
-using Brivelin.CyGUI.Commands.AEC.WallCommands;
 
 
 namespace Brivelin.CyAEC.Elements.Wall

@@ -6,8 +6,6 @@ namespace Brivelin.CyAEC.Elements.Wall
     using Brivelin.CyCore.Collections;
     using Brivelin.CyMath;
     using Brivelin.CyMath.Collections;
-    using Brivelin.CyNcStruct.Elements;
-    using Brivelin.CySolid.Elements;
     using System;
     using System.Collections;
     using System.Collections.Generic;

@@ -1,15 +1,10 @@
 using System.Collections;
 
 using Brivelin.CyAEC.Model;
-using Brivelin.CyAEC.Elements.Window;
-using Brivelin.CyAEC.Elements.Door;
-using Brivelin.CyAEC.Elements.Opening;
-using Brivelin.CyAEC.Elements.Absys;
 
 using Brivelin.CyMath;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Application;
 
 namespace Brivelin.CyAEC.Elements.Wall {
     public sealed partial class WallIntersector {

@@ -1,4 +1,3 @@
-using Brivelin.CyAEC.SpaceAndZone.Room;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Collections;
 

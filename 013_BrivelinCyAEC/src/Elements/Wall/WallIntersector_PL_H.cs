@@ -1,4 +1,3 @@
-using Brivelin.CyAEC.Functions.Wall;
 using Brivelin.CyCore;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;

@@ -1,6 +1,5 @@
 using System;
 using System.Runtime.Serialization;
-using Brivelin.CyCore.Commands;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;

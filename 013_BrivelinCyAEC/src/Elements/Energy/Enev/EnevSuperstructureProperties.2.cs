@@ -1,5 +1,4 @@
 using System;
-using Brivelin.CyGUI.Collections;
 using Brivelin.PrilaZo.Collections;
 using Brivelin.CyAEC.Elements.Energy.Enev;
 

@@ -1,27 +1,17 @@
 namespace Brivelin.CyAEC.Elements.Energy.Enev
 {
     using Brivelin.CyAEC.Collections;
-    using Brivelin.CyAEC.Dialogs.PropertyPages;
-    using Brivelin.CyAEC.ElementHandling;
     using Brivelin.CyAEC.Materials;
     using Brivelin.CyCatalog;
     using Brivelin.CyCore;
     using Brivelin.CyCore.Collections;
-    using Brivelin.CyCore.Dialogs;
-    using Brivelin.CyCore.Dialogs.PropertyPages;
-    using Brivelin.CyCore.FaceProperties;
     using Brivelin.CyCore.Serialization;
     using Brivelin.CyCore.V2D;
-    using Brivelin.CyCore.V3D;
-    using Brivelin.CyCore.WallProperties;
-    using Brivelin.CyCore.WallProperties.Dialog;
     using Brivelin.CyGUI.Base;
-    using Brivelin.CyGUI.Base.Collections;
     using Brivelin.CyGUI.Drawing;
     using Brivelin.PrilaZo;
     using Brivelin.PrilaZo.Attributes;
     using Brivelin.PrilaZo.Configuration;
-    using Brivelin.Drawing.LineTypes;
     using System;
     using System.Runtime.Serialization;
     using System.Windows.Forms;

@@ -1,4 +1,3 @@
-using Brivelin.CyGUI.Collections;
 using Brivelin.PrilaZo.Collections;
 
 

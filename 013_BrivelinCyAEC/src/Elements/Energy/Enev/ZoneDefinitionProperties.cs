@@ -5,8 +5,6 @@ using System.Diagnostics.CodeAnalysis;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Collections;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.parsers;
-using Brivelin.PrilaZo.parsers.ExpressionParser;
 using Brivelin.CyCore;
 using Brivelin.CyGUI.Base;
 using System.Drawing;

@@ -4,14 +4,10 @@ using System.Runtime.Serialization;
 using System.Collections.Generic;
 
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Attributes;
 using Brivelin.CyAEC.Settings;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Attributes;
-using Brivelin.CyCore.Attributes.Extensions;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Drawing;
 using Brivelin.CyCore.Settings;
 using Brivelin.CyCore.UndoRedo;
 using Brivelin.CyCore.V2D;
@@ -21,12 +17,9 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyNc.Object;
-using Brivelin.CySolid.Objects;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.MeltaBex;
-using Brivelin.CyCatalog.Manager.Material;
 
 namespace Brivelin.CyAEC.Elements.Energy.Enev
 {

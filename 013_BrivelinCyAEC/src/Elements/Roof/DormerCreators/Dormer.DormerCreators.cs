@@ -2,11 +2,9 @@ using System;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.PrilaZo.Reporting;
 using Brivelin.CyAEC.Elements.Roof;
 
 using GarmeZo;
-using Brivelin.CyAEC.Elements.Roof.GarmeZoAdapter;
 
 namespace Brivelin.CyAEC.Elements.Roof.DormerCreators
 {

@@ -2,9 +2,7 @@ using System;
 using System.Collections.Generic;
 
 using Brivelin.CyAEC.Basics;
-using Brivelin.CyCatalog.DataTypes;
 using Brivelin.CyMath;
-using Brivelin.CyMath.DataTypes;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;

@@ -7,11 +7,6 @@ using Brivelin.CyCore;
 
 using Brivelin.PrilaZo;
 
-using Brivelin.CyCore.BasicQuantities;
-using Brivelin.CyCore.Math;
-using Brivelin.CyCore.Geo3D;
-using Brivelin.CyCore.Geo2D;
-using Brivelin.CyCore.Lib2D;
 using Brivelin.CyCore.V2D;
 
 using Brivelin.CyMath;
@@ -20,8 +15,6 @@ using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Collections;
 
 using Brivelin.CyGUI;
-using Brivelin.CyGUI.Command;
-using Brivelin.CyGUI.Elements;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyGUI.Base;
 
@@ -29,17 +22,9 @@ using Brivelin.MeltaBex;
 using Brivelin.CyNcStruct.Lib3D;
 
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.BasicElements;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Stair;
 using Brivelin.CyAEC.Elements.Stair.StairMath;
-using Brivelin.CyAEC.Elements.Stair.StairWinForms;
-using Brivelin.CyAEC.Elements.Stair.DialogRibbons;
-using Brivelin.CyAEC.Elements.StructureElements;
-using Brivelin.CyAEC.Elements.Railing;
-using Brivelin.CyAEC.CreateEditElements;
-using Brivelin.CyAEC.CreateEditElements.GeometricElements;
-using Brivelin.CyAEC.InteractorsUtils.ViewInteractors;
 using GarmeZo;
 
 #endregion

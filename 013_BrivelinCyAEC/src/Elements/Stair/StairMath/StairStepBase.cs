@@ -12,10 +12,6 @@ using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.CyNcStruct.Solids;
 using Brivelin.CyMath.Collections;
 using Brivelin.CySolid.Collections;
-using Brivelin.CyNcStruct.Elements3D;
-using Brivelin.CyNcStruct.Lib2D;
-using Brivelin.CyNcStruct.Lib2D.Elements;
-using Brivelin.PrilaZo.Data;
 
 namespace Brivelin.CyAEC.Elements.Stair.StairMath
 {

@@ -15,9 +15,6 @@ using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyNcStruct;
-using Brivelin.CyNcStruct.Meta;
-using Brivelin.CyNcStruct.Rendering;
-using Brivelin.CyNcStruct.Proxy;
 
 using Brivelin.CyAEC.Model.BTerrain;
 

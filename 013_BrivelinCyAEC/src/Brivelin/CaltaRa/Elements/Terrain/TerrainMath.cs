@@ -4,8 +4,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CyMath.Collections.Geo3D;
-using Brivelin.CyMath.Base;
 using Brivelin.PrilaZo;
 
 namespace Brivelin.CyAEC.Elements.Terrain
