@@ -13,5 +13,13 @@ namespace A
         {
             return "#" + id;
         }
+
+        /// <summary>
+        /// stand-in: the resource strings; a lookup gives the key's name.
+        /// </summary>
+        internal static class P
+        {
+            internal static string _1_cursor_object_could_not_be_set_ { get { return "_1_cursor_object_could_not_be_set_"; } }
+        }
     }
 }

@@ -6,6 +6,7 @@ namespace Brivelin.CyAEC.Elements
   using System.Windows.Forms;
 
   using Brivelin.CyCore;
+  using ResourceHelper = Brivelin.CyAEC.ResourceHelper;
   using Brivelin.CyGUI.Base;
   using Brivelin.CyGUI.Drawing;
   using Brivelin.CyMath;

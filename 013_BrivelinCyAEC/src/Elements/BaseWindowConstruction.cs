@@ -3,7 +3,6 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Runtime.Serialization;
 
-using A = Brivelin.CyAEC;
 using C = Brivelin.CyCore;
 using CAE = Brivelin.CyAEC.Elements;
 using CAO= Brivelin.CyAEC.Elements.Openings;
@@ -26,7 +25,7 @@ using CUAttr = Brivelin.PrilaZo.Attributes;
 using CUM = Brivelin.PrilaZo.Model;
 using CV = Brivelin.MeltaBex.Public;
 
-namespace Brivelin.CyAEC.Elements{
+namespace Brivelin.CyAEC.Elements{ using A = Brivelin.CyAEC;
    /// <summary>
    /// A window opening element that is built from its window construction,
    /// sill and representation properties.

@@ -1,7 +1,6 @@
 using System;
 using System.Runtime.Serialization;
 
-using A = Brivelin.CyAEC;
 using CAB = Brivelin.CyAEC.Base;
 using CAC = Brivelin.CyAEC.Catalog;
 using CAE = Brivelin.CyAEC.Elements;
@@ -23,7 +22,7 @@ using CVisu = Brivelin.MeltaBex;
 using CVP = Brivelin.MeltaBex.Public;
 
 
-namespace Brivelin.CyAEC.Elements{
+namespace Brivelin.CyAEC.Elements{ using A = Brivelin.CyAEC;
 	/// <summary>
 	/// Solid volume built from the contour of a room.
 	/// </summary>

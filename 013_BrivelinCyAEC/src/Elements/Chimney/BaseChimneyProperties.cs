@@ -3,6 +3,7 @@ namespace Brivelin.CyAEC.Elements.Chimney
 	using Brivelin.CyAEC.Collections;
 	using Brivelin.CyAEC.Materials;
 	using Brivelin.CyCore;
+	using ResourceHelper = Brivelin.CyAEC.ResourceHelper;
 	using Brivelin.CyCore.Collections;
 	using Brivelin.CyCore.Serialization;
 	using Brivelin.CyCore.V2D;

@@ -1,7 +1,6 @@
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath;
 using Brivelin.CyNcStruct;
-using AEC.UI.VisualStyles.XPTable.Models;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;

@@ -29,7 +29,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 	using Brivelin.CyMath.Collections;
 	
 	// CyAEC...
-    using Brivelin.CyAEC.Model.BTerrain;
+    using static Brivelin.CyAEC.Model.BTerrain;
 
 	/// <summary>
 	/// Terrain shaper that forms an embankment along a line.

@@ -25,7 +25,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
     using Brivelin.CyMath.Geo2D;
 
 	// CyAEC...
-    using Brivelin.CyAEC.Model.BTerrain;
+    using static Brivelin.CyAEC.Model.BTerrain;
 
 	/// <summary>
 	/// Conatins all the dialog properties for TerrainFormBank objects...

@@ -25,7 +25,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 	using Brivelin.PrilaZo.Configuration;
 	using Brivelin.PrilaZo.Serialization;
 
-	using Brivelin.CyAEC.Model.BTerrain;
+	using static Brivelin.CyAEC.Model.BTerrain;
 
 	/// <summary>
 	/// Terrain shaper that raises a hill over a rectangle: a normalized profile curve is sampled

@@ -16,7 +16,7 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 	using Brivelin.CyMath.Geo2D;
 
 	using Brivelin.Preview;
-	using Brivelin.CyAEC.Model.BTerrain;
+	using static Brivelin.CyAEC.Model.BTerrain;
 
 	/// <summary>
 	/// Settings for TerrainFormHill. They are also the dialog data source, the defaults store and

@@ -19,7 +19,7 @@ using Brivelin.CySolid;
 using Brivelin.MeltaBex.Public;
 
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Model.BTerrain;
+using static Brivelin.CyAEC.Model.BTerrain;
 
 namespace Brivelin.CyAEC.Elements.Terrain
 {

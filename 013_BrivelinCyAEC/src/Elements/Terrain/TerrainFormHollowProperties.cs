@@ -20,7 +20,7 @@ using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements;
 
 
-using Brivelin.CyAEC.Model.BTerrain;
+using static Brivelin.CyAEC.Model.BTerrain;
 
 namespace Brivelin.CyAEC.Elements.Terrain
 {

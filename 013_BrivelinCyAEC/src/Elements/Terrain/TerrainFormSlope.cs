@@ -2,7 +2,7 @@ using System;
 using System.Collections;
 using System.Runtime.Serialization;
 using System.Windows.Forms;
-using Brivelin.CyAEC.Model.BTerrain;
+using static Brivelin.CyAEC.Model.BTerrain;
 using Brivelin.CyCore;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyGUI.Base;

@@ -4,6 +4,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
     using Brivelin.CyAEC.Materials;
     using Brivelin.CyCatalog;
     using Brivelin.CyCore;
+    using ResourceHelper = Brivelin.CyAEC.ResourceHelper;
     using Brivelin.CyCore.Collections;
     using Brivelin.CyCore.Serialization;
     using Brivelin.CyCore.V2D;

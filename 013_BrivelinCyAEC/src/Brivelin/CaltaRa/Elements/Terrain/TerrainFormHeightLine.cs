@@ -16,7 +16,7 @@ using Brivelin.CyGUI.Drawing;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyNcStruct;
 
-using Brivelin.CyAEC.Model.BTerrain;
+using static Brivelin.CyAEC.Model.BTerrain;
 
 namespace Brivelin.CyAEC.Elements.Terrain {
 	#region TerrainFormHeightLine
