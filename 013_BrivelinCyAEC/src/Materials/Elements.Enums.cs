@@ -6,7 +6,6 @@ using Brivelin.MeltaBex.Public;
 using Brivelin.CyAEC.Elements.OpeningConstruction;
 using Brivelin.CyAEC.Elements.Openings;
 using Brivelin.CyAEC.Elements.Wall;
-using Brivelin.CyAEC.Elements.Layer;
 
 namespace Brivelin.CyAEC.Materials
 {
