@@ -45,6 +45,7 @@ namespace Brivelin.CyAEC.Elements.Openings
   public enum HoleType
   {
     Wall    = 0,   
-    Ceiling = 1
+    Ceiling = 1,
+    Floor   = 2
   }
 }
