@@ -27,8 +27,10 @@ namespace Infragistics.Win
 namespace Infragistics.Win.UltraWinEditors
 {
     /// <summary>A check box.</summary>
-    public class UltraCheckEditor : CheckBox
+    public class UltraCheckEditor : CheckBox, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         public Appearance Appearance { get; set; } = new Appearance();
         public DefaultableBoolean UseOsThemes { get; set; }
     }
@@ -71,6 +73,7 @@ namespace Infragistics.Win.UltraWinEditors
         public ValueListItem Add(object dataValue, string displayText) { var i = new ValueListItem(dataValue, displayText); Add(i); return i; }
         public new void AddRange(IEnumerable<ValueListItem> items) { base.AddRange(items); owner.Rebuild(); }
         public new bool Remove(ValueListItem item) { bool r = base.Remove(item); owner.Rebuild(); return r; }
+        public void Remove(int index) { base.RemoveAt(index); owner.Rebuild(); }
     }
 
     /// <summary>A column of radio buttons, one per item; Value is the data value of the checked one.</summary>

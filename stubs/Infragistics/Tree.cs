@@ -68,7 +68,7 @@ namespace Infragistics.Win.UltraWinTree
         public UltraTreeNode this[string key] { get { foreach (UltraTreeNode n in inner) if (n.Key == key) return n; return null; } }
         public UltraTreeNode Add(string key, string text) { var n = new UltraTreeNode(key, text); inner.Add(n); return n; }
         public UltraTreeNode Add(string text) { return Add(null, text); }
-        public void Add(UltraTreeNode node) { inner.Add(node); }
+        public int Add(UltraTreeNode node) { inner.Add(node); return inner.Count - 1; }
         public void AddRange(UltraTreeNode[] nodes) { inner.AddRange(nodes); }
         public void Insert(int index, UltraTreeNode node) { inner.Insert(index, node); }
         public void Remove(UltraTreeNode node) { inner.Remove(node); }
@@ -161,7 +161,8 @@ namespace Infragistics.Win.UltraWinTree
             AfterSelect?.Invoke(this, new SelectEventArgs(new SelectedNodesCollection(e.Node as UltraTreeNode)));
             RequestImages();
         }
-        protected override void OnAfterCheck(TreeViewEventArgs e) { base.OnAfterCheck(e); AfterCheck?.Invoke(this, new NodeEventArgs(e.Node as UltraTreeNode)); }
+        protected override void OnAfterCheck(TreeViewEventArgs e) { base.OnAfterCheck(e); OnAfterCheck(new NodeEventArgs(e.Node as UltraTreeNode)); }
+        protected virtual void OnAfterCheck(NodeEventArgs e) { AfterCheck?.Invoke(this, e); }
         protected override void OnAfterExpand(TreeViewEventArgs e) { base.OnAfterExpand(e); AfterExpand?.Invoke(this, new NodeEventArgs(e.Node as UltraTreeNode)); RequestImages(); }
         protected override void OnAfterCollapse(TreeViewEventArgs e) { base.OnAfterCollapse(e); AfterCollapse?.Invoke(this, new NodeEventArgs(e.Node as UltraTreeNode)); RequestImages(); }
         protected override void OnHandleCreated(EventArgs e) { base.OnHandleCreated(e); ApplyImages(); }

@@ -4,7 +4,7 @@ using System.Drawing;
 
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CyMath.Util;
+using static Brivelin.CyMath.Util;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
@@ -52,7 +52,7 @@ namespace Brivelin.CyCore.Tools.PointConstruction
                 double distance = startPoint.GetDistanceTo(currentPoint);
                 EditValueDialog dialog = new EditValueDialog(distance);
                  dialog.Title = ResourceHelper.GetString(CyCore.CoreStringNames.TOOLBOINTWITHOFFSET);
-                dialog.ValueType = CyGUI.Controls.NumericValueType.kNumericLength;
+                dialog.ValueType = CyGUI.Controls.NumericValueType.Length;
 
                 if (dialog.ShowDialog(form) == DialogResult.OK)
                 {
