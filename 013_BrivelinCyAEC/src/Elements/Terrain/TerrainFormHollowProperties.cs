@@ -11,7 +11,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.Serialization;
 using Brivelin.CyCore;
-using Brivelin.CyCore.IO;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.MeltaBex;
@@ -21,7 +20,7 @@ using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements;
 
 
-using Brivelin.CyAEC.Model.BTerrain;
+using static Brivelin.CyAEC.Model.BTerrain;
 
 namespace Brivelin.CyAEC.Elements.Terrain
 {

@@ -16,12 +16,10 @@ using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyNcStruct;
-using Brivelin.CyNcStruct.Rendering;
-using Brivelin.CyNcStruct.Proxy;
 
-using Brivelin.CaltaRa.Model.BTerrain;
+using static Brivelin.CyAEC.Model.BTerrain;
 
-namespace Brivelin.CaltaRa.Elements.Terrain {
+namespace Brivelin.CyAEC.Elements.Terrain {
 	#region TerrainFormHeightPoint
 	/// <summary>
 	/// Terrain shaper for a single height point, drawn in plan as a height label above an X marker.
