@@ -13,15 +13,13 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyCore;
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.V3D;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CySolid;
 using Brivelin.MeltaBex.Public;
 
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Model.BTerrain;
-using Brivelin.CyAEC.Model.BEnvironment;
+using static Brivelin.CyAEC.Model.BTerrain;
 
 namespace Brivelin.CyAEC.Elements.Terrain
 {

@@ -4,11 +4,9 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CyMath.Collections.Geo3D;
-using Brivelin.CyMath.Base;
 using Brivelin.PrilaZo;
 
-namespace Brivelin.CaltaRa.Elements.Terrain
+namespace Brivelin.CyAEC.Elements.Terrain
 {
     /// <summary>
     /// Zusaetzliche Mathematische Funktionen zum Umgang mit dem Terrain
