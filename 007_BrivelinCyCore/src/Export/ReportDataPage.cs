@@ -110,16 +110,16 @@ namespace Brivelin.CyCore.Export
 			if (!(Data is ReportData))
 			{
 				this.updatingDialogData = false;
-				return UpdateDialogDataResult.ExpectedParameterNotSet;
+				return UpdateDialogDataResult.DataTypeInvalid;
 			}
 
 			// The page itself does not copy anything back, because the control already writes its
 			// changes into the data directly.
 			UpdateDialogDataResult result;
 			if (updateDialogData)
-				result = UpdateDialogDataResult.UpdateData;
+				result = UpdateDialogDataResult.DataValidated;
 			else
-				result = UpdateDialogDataResult.PageDataInSync;
+				result = UpdateDialogDataResult.DialogUpdated;
 
 			this.updatingDialogData = false;
 			return result;

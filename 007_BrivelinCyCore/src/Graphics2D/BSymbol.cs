@@ -307,12 +307,12 @@ namespace Brivelin.CyCore.Graphics2D
 				default:
 					return base.GetTypeName(nameCase);
 
-				case TypeNameCase.TN_Normal:
+				case TypeNameCase.Singular:
                     return ResourceHelper.GetString("bookTreeCat060");
 
-				case TypeNameCase.TN_NoBlanks:
+				case TypeNameCase.Plural:
                     return ResourceHelper.GetString("strSymbol");
-				case TypeNameCase.TN_USL:
+				case TypeNameCase.Genitive:
                     return ResourceHelper.GetString("strSymbol2d");
 			}
 		}
@@ -543,7 +543,7 @@ namespace Brivelin.CyCore.Graphics2D
             if ((viewMan != null) && (viewMan is ViewMan2D))
             {
                 string sepName = string.Format(ResourceHelper.GetString(SEPARATE_NAME),
-                    this.GetTypeName(TypeNameCase.TN_Normal),
+                    this.GetTypeName(TypeNameCase.Singular),
                     ResourceHelper.GetString("strPresentations"));
                 int isepTask = customTasks.Add(new CustomTask(sepName, new EventHandler(this.Separate), Shortcut.None));
                 return true;
@@ -649,7 +649,7 @@ namespace Brivelin.CyCore.Graphics2D
 
             // Create undo entry
             string sepDesc = string.Format(ResourceHelper.GetString("strCreateUndoDesc"),
-                this.GetTypeName(TypeNameCase.TN_Normal),
+                this.GetTypeName(TypeNameCase.Singular),
                 ResourceHelper.GetString("strPresentations"));
             if (undo)
             {

@@ -221,11 +221,11 @@ namespace Brivelin.CyCore.Graphics2D
             // name. Unlike CloneUndo, which keeps the object GUID, Clone assigns a new one.
             switch (nameCase) {
                 // display Line start with caps
-                case TypeNameCase.Short:
+                case TypeNameCase.Singular:
                     return ResourceHelper.GetString(A.UA.L(1721));
-                case TypeNameCase.ShortLower:
+                case TypeNameCase.Plural:
                     return ResourceHelper.GetString(A.UA.L(1721));
-                case TypeNameCase.Long:
+                case TypeNameCase.Genitive:
                     return ResourceHelper.GetString(A.UA.L(1721));
                 default:
                     return base.GetTypeName(nameCase);

@@ -290,22 +290,22 @@ namespace Brivelin.CyCore.Graphics2D {
 			// Subtype 1 uses one resource string for all three cases, including the plural.
 			if (LineProps.BaseObjectSubType == 1) {
 				switch(nameCase) {
-				case TypeNameCase.SingularFirstUpper:
+				case TypeNameCase.Singular:
 					return ResourceHelper.GetString("strBaseLineSingular");
-				case TypeNameCase.PluralFirstUpper:
+				case TypeNameCase.Plural:
 					return ResourceHelper.GetString("strBaseLineSingular");
-				case TypeNameCase.SingularUpper:
+				case TypeNameCase.Genitive:
 					return ResourceHelper.GetString("strBaseLineSingular");
 				default:
 					return base.GetTypeName(nameCase);
 				}
 			}
 			switch(nameCase) {
-			case TypeNameCase.SingularFirstUpper:
+			case TypeNameCase.Singular:
 				return ResourceHelper.GetString("strBaseLineSingularFirstLetterUppercase");
-			case TypeNameCase.PluralFirstUpper:
+			case TypeNameCase.Plural:
 				return ResourceHelper.GetString("strBaseLinePluralFirstLetterUppercase");
-			case TypeNameCase.SingularUpper:
+			case TypeNameCase.Genitive:
 				return ResourceHelper.GetString("strBaseLineSingularUppercase");
 			default:
 				return base.GetTypeName(nameCase);

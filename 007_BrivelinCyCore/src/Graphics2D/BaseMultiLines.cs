@@ -221,11 +221,11 @@ namespace Brivelin.CyCore.Graphics2D {
 		/// <returns>Type name string.</returns>
 		public override string GetTypeName(TypeNameCase nameCase) {
 			switch(nameCase) {
-			case TypeNameCase.SingularFirstUpper:
+			case TypeNameCase.Singular:
 				return ResourceHelper.GetString("strBaseMultiLinesSingular");
-			case TypeNameCase.PluralFirstUpper:
+			case TypeNameCase.Plural:
 				return ResourceHelper.GetString("strBaseMultiLinesPlural");
-			case TypeNameCase.SingularUpper:
+			case TypeNameCase.Genitive:
 				return ResourceHelper.GetString("strBaseMultiLinesSingularUppercase");
 			default:
 				return base.GetTypeName(nameCase);

@@ -162,7 +162,7 @@ namespace Brivelin.CyCore.Graphics2D
 				case Brivelin.CyGUI.Base.TypeNameCase.Plural:
 					return ResourceHelper.GetString("strPointPlural");
 					
-				case Brivelin.CyGUI.Base.TypeNameCase.Originally:
+				case Brivelin.CyGUI.Base.TypeNameCase.Genitive:
 					return ResourceHelper.GetString("strPointOriginally");
 			}
 		}

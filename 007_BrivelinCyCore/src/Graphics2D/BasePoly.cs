@@ -209,11 +209,11 @@ namespace Brivelin.CyCore.Graphics2D {
 		/// <returns>Type name string.</returns>
 		public override string GetTypeName(TypeNameCase nameCase) {
 			switch(nameCase) {
-			case TypeNameCase.SingularFirstUpper:
+			case TypeNameCase.Singular:
 				return ResourceHelper.GetString("strBasePolySingular");
-			case TypeNameCase.PluralFirstUpper:
+			case TypeNameCase.Plural:
 				return ResourceHelper.GetString("strBasePolyPlural");
-			case TypeNameCase.SingularUpper:
+			case TypeNameCase.Genitive:
 				return ResourceHelper.GetString("strBasePolySingularUppercase");
 			default:
 				return base.GetTypeName(nameCase);

@@ -261,15 +261,15 @@ namespace Brivelin.CyCore.Graphics2D
 		{
 			switch (nameCase)
 			{
-				case TypeNameCase.Lower:
+				case TypeNameCase.Singular:
 				{
 					return ResourceHelper.GetString ("strPolygon_x");
 				}
-				case TypeNameCase.Mixed:
+				case TypeNameCase.Plural:
 				{
 					return ResourceHelper.GetString ("strPolygon");
 				}
-				case TypeNameCase.Upper:
+				case TypeNameCase.Genitive:
 				{
 					return ResourceHelper.GetString ("strPolygon_");
 				}

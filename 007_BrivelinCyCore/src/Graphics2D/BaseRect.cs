@@ -340,15 +340,15 @@ namespace Brivelin.CyCore.Graphics2D
 		{
 			switch (nameCase)
 			{
-				case TypeNameCase.Lower:
+				case TypeNameCase.Singular:
 				{
 					return ResourceHelper.GetString ("strRectangle_x");
 				}
-				case TypeNameCase.Mixed:
+				case TypeNameCase.Plural:
 				{
 					return ResourceHelper.GetString ("strRectangle");
 				}
-				case TypeNameCase.Upper:
+				case TypeNameCase.Genitive:
 				{
 					return ResourceHelper.GetString ("strRectangle_");
 				}

@@ -151,7 +151,7 @@ namespace Brivelin.CyCore.Graphics2D
 					return ResourceHelper.GetString(A.UA.L(68022));
 				case TypeNameCase.Singular:
 					return ResourceHelper.GetString(A.UA.L(1410));
-				case TypeNameCase.Template:
+				case TypeNameCase.Genitive:
 					return ResourceHelper.GetString(A.UA.L(67993));
 				default:
 					return base.GetTypeName(nameCase);
@@ -438,7 +438,7 @@ namespace Brivelin.CyCore.Graphics2D
                     return ResourceHelper.GetString(A.UA.L(68558));
                 case TypeNameCase.Singular:
                     return ResourceHelper.GetString(A.UA.L(1435));
-                case TypeNameCase.Template:
+                case TypeNameCase.Genitive:
                     return ResourceHelper.GetString(A.UA.L(68523));
                 default:
                     return base.GetTypeName(nameCase);
@@ -722,7 +722,7 @@ namespace Brivelin.CyCore.Graphics2D
                     return ResourceHelper.GetString(A.UA.L(69311));
                 case TypeNameCase.Singular:
                     return ResourceHelper.GetString(A.UA.L(1466));
-                case TypeNameCase.Template:
+                case TypeNameCase.Genitive:
                     return ResourceHelper.GetString(A.UA.L(69274));
                 default:
                     return base.GetTypeName(nameCase);
@@ -965,7 +965,7 @@ namespace Brivelin.CyCore.Graphics2D
                     return ResourceHelper.GetString(A.UA.L(69952));
                 case TypeNameCase.Singular:
                     return ResourceHelper.GetString(A.UA.L(69896));
-                case TypeNameCase.Template:
+                case TypeNameCase.Genitive:
                     return ResourceHelper.GetString(A.UA.L(69863));
                 default:
                     return base.GetTypeName(nameCase);

@@ -48,7 +48,7 @@ namespace Brivelin.CyCore.Graphics3D
 			// Setting the controls below raises their change events, which call back into this
 			// method; the flag makes those nested calls return Ignored.
 			if (updatingDialogData)
-				return UpdateDialogDataResult.Ignored;
+				return UpdateDialogDataResult.NoOperation;
 
 			updatingDialogData = true;
 
@@ -58,7 +58,7 @@ namespace Brivelin.CyCore.Graphics3D
 		   if (ls == null)
 			{
 				updatingDialogData = false;
-				return UpdateDialogDataResult.Abort;
+				return UpdateDialogDataResult.DataTypeInvalid;
 			}
 
 			UpdateDialogDataResult res;
@@ -80,7 +80,7 @@ namespace Brivelin.CyCore.Graphics3D
 				edColor.Color        = ls.LightColor;
 				edIntensity.Value    = ls.AmbientIntensity;
 				cbShowPreview.Checked = ls.ShowLightPreview;
-				res                   = UpdateDialogDataResult.Init;
+				res                   = UpdateDialogDataResult.DialogUpdated;
 			}
 			updatingDialogData = false;
 			return res;

@@ -858,9 +858,9 @@ namespace Brivelin.CyCore.Graphics3D
 
 		public override string GetTypeName(TypeNameCase nameCase)
 		{
-			if (nameCase == TypeNameCase.Capitalized) return ResourceHelper.GetString("strMeshObjectReadable");
-			if (nameCase == TypeNameCase.PlurCapitalized) return ResourceHelper.GetString("strMeshObjectCapReadable");
-			if (nameCase == TypeNameCase.PlurLowerCase) return ResourceHelper.GetString("strMeshObjectManyReadable");
+			if (nameCase == TypeNameCase.Singular) return ResourceHelper.GetString("strMeshObjectReadable");
+			if (nameCase == TypeNameCase.Plural) return ResourceHelper.GetString("strMeshObjectCapReadable");
+			if (nameCase == TypeNameCase.Genitive) return ResourceHelper.GetString("strMeshObjectManyReadable");
 			else return base.GetTypeName(nameCase);
 		}
 

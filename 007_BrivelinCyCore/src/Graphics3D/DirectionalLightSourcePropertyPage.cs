@@ -32,7 +32,7 @@ namespace Brivelin.CyCore.Graphics3D
 		{
 			if (this.updatingDialogData)
 			{
-				return UpdateDialogDataResult.Empty;
+				return UpdateDialogDataResult.NoOperation;
 			}
 			this.updatingDialogData = true;
 			LightSourceProperties lightSourceProperties = base.Data as LightSourceProperties;

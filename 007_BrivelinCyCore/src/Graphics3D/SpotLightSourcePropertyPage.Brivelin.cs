@@ -28,7 +28,7 @@ namespace Brivelin.CyCore.Graphics3D
 		{
 			if (updatingDialogData)
 			{
-				return Brivelin.CyGUI.Base.UpdateDialogDataResult.SameData;
+				return Brivelin.CyGUI.Base.UpdateDialogDataResult.NoOperation;
 			}
 
 			updatingDialogData = true;
@@ -37,7 +37,7 @@ namespace Brivelin.CyCore.Graphics3D
 			if (m_SpotLightSourceProperties == null)
 			{
 				updatingDialogData = false;
-				return Brivelin.CyGUI.Base.UpdateDialogDataResult.NotApplicable;
+				return Brivelin.CyGUI.Base.UpdateDialogDataResult.DataTypeInvalid;
 			}
 
 			Brivelin.CyGUI.Base.UpdateDialogDataResult result;

@@ -229,7 +229,7 @@ namespace Brivelin.CyCore.Graphics3D
                     }
                     index++;
                 }
-                result = Brivelin.CyGUI.Base.UpdateDialogDataResult.DialogDataChanged;
+                result = Brivelin.CyGUI.Base.UpdateDialogDataResult.DialogUpdated;
             }
             // Runs while the guard is still set, so any events from enabling or disabling controls
             // are ignored.

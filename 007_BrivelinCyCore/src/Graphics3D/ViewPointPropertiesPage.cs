@@ -142,7 +142,7 @@ namespace Brivelin.CyCore.Graphics3D
       }
       updatingDialogData = true;
 
-      UpdateDialogDataResult result = UpdateDialogDataResult.UnKnown;
+      UpdateDialogDataResult result = UpdateDialogDataResult.NoOperation;
 			
       //first we need the reference to the data
       ViewPointProperties properties = (Data as ViewPointProperties);

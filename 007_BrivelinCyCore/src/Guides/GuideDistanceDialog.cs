@@ -36,11 +36,11 @@ namespace Brivelin.CyCore.Guides {
         protected override UpdateDialogDataResult UpdateDialogData(bool updateDialogData) {
             // This guard stops a value change made while writing the editor from re-entering and
             // writing back.
-            if (updatingDialogData) { return UpdateDialogDataResult.Idle; }
+            if (updatingDialogData) { return UpdateDialogDataResult.NoOperation; }
 
             GuideToolData a = Data as GuideToolData;
             // Data of any other type is reported as an error, and nothing is changed.
-            if (a == null) { return UpdateDialogDataResult.ErrorHit; }
+            if (a == null) { return UpdateDialogDataResult.DataTypeInvalid; }
 
             updatingDialogData = true;
             UpdateDialogDataResult c;
@@ -51,7 +51,7 @@ namespace Brivelin.CyCore.Guides {
             }
             else {
                 _numNumber.Value = a.ParallelDistance;
-                c = UpdateDialogDataResult.ViewUpdated;
+                c = UpdateDialogDataResult.DialogUpdated;
             }
             updatingDialogData = false;
             return c;

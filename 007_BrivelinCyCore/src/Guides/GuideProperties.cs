@@ -279,7 +279,7 @@ namespace Brivelin.CyCore.Guides
                 // copied.
                 dlgData.LineProps = this.previewLineProps.LineProperties;
                 dlgData.Angle = this.editLineAngle.Value;
-                result = UpdateDialogDataResult.DataWasUpdated;
+                result = UpdateDialogDataResult.DataValidated;
 
             }
             else
@@ -287,7 +287,7 @@ namespace Brivelin.CyCore.Guides
 
                 this.previewLineProps.LineProperties = dlgData.LineProps;
                 this.editLineAngle.Value = dlgData.Angle;
-                result = UpdateDialogDataResult.ControlsWereUpdated;
+                result = UpdateDialogDataResult.DialogUpdated;
 
             }
 

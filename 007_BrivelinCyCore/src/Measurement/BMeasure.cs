@@ -1695,9 +1695,9 @@ namespace Brivelin.CyCore.Measurement
     {
       switch (nameCase)
       {
-        case TypeNameCase.UpperCase: return ResourceHelper.GetString("typeTitleMeasurement");
-        case TypeNameCase.FriendlyLowerCase: return ResourceHelper.GetString("typeFriendlyName");
-        case TypeNameCase.FriendlyUpperCase: return ResourceHelper.GetString("typeTitle");
+        case TypeNameCase.Singular: return ResourceHelper.GetString("typeTitleMeasurement");
+        case TypeNameCase.Plural: return ResourceHelper.GetString("typeFriendlyName");
+        case TypeNameCase.Genitive: return ResourceHelper.GetString("typeTitle");
         default: return base.GetTypeName(nameCase);
       }
     }

@@ -219,7 +219,7 @@ namespace Brivelin.CyCore.Measurement
 			switch (nameCase)
 			{
 			case TypeNameCase.Singular: return ResourceHelper.GetString("BMeasure3D.Name");
-			case TypeNameCase.SingularLower: return ResourceHelper.GetString("BMeasure3D.NameLower");
+			case TypeNameCase.Genitive: return ResourceHelper.GetString("BMeasure3D.NameLower");
 			case TypeNameCase.Plural: return ResourceHelper.GetString("BMeasure3D.PluralName");
 			default: return base.GetTypeName(nameCase);
 			}

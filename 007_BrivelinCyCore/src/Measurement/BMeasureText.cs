@@ -95,9 +95,9 @@ namespace Brivelin.CyCore.Measurement
 			{
 				case TypeNameCase.Plural:
 					return ResourceHelper.GetString("CyCoreTexts");
-				case TypeNameCase.Small:
+				case TypeNameCase.Genitive:
 					return ResourceHelper.GetString("CyCoreLabels");
-				case TypeNameCase.Capital:
+				case TypeNameCase.Singular:
 					return ResourceHelper.GetString("CyCoreLabel");
 				default:
 					return base.GetTypeName(nameCase);

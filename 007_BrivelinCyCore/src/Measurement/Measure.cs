@@ -124,7 +124,7 @@ namespace Brivelin.CyCore.Measurement
                     showMeasureUnitCheckBox.Checked = measureProps.ShowMeasureUnit;
                     useGlobalUnitCheckBox.Checked = measureProps.UseGlobalUnit;
 
-                    result = UpdateDialogDataResult.ApplicationIdle;
+                    result = UpdateDialogDataResult.DialogUpdated;
                 }
                 else
                 {
@@ -163,7 +163,7 @@ namespace Brivelin.CyCore.Measurement
                     measureProps.ShowMeasureUnit = showMeasureUnitCheckBox.Checked;
                     measureProps.UseGlobalUnit = useGlobalUnitCheckBox.Checked;
 
-                    result = UpdateDialogDataResult.Valid;
+                    result = UpdateDialogDataResult.DataValidated;
                 }
             }
             finally

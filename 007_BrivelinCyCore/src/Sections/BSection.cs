@@ -311,7 +311,7 @@ namespace Brivelin.CyCore.Sections
 
 		public override string GetTypeName(TypeNameCase nameCase)
 		{
-			if (nameCase == TypeNameCase.CaseSingular)
+			if (nameCase == TypeNameCase.Singular)
 				return ResourceHelper.GetString("Section.Name");
 
 			return base.GetTypeName(nameCase);
@@ -480,13 +480,13 @@ namespace Brivelin.CyCore.Sections
 		{
 			switch (nameCase)
 			{
-				case TypeNameCase.CaseSingular:
+				case TypeNameCase.Singular:
 					return ResourceHelper.GetString("SectionAnnotation.Name");
 
-				case TypeNameCase.CasePlural:
+				case TypeNameCase.Plural:
 					return ResourceHelper.GetString("Text.Name");
 
-				case TypeNameCase.CaseSpecial:
+				case TypeNameCase.Genitive:
 					return ResourceHelper.GetString("SectionAnnotation.Name");
 
 				default:

@@ -169,7 +169,7 @@ namespace Brivelin.CyCore.Sections
 			if (data == null)
 			{
 				this.updatingDialogData = false;
-				return UpdateDialogDataResult.NullData;
+				return UpdateDialogDataResult.DataTypeInvalid;
 			}
 
 			UpdateDialogDataResult result;

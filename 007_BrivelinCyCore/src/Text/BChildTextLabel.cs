@@ -139,13 +139,13 @@ namespace Brivelin.CyCore.Text
         {
             switch (nameCase)
             {
-                case TypeNameCase.Normal:
+                case TypeNameCase.Singular:
                     return ResourceHelper.GetString("Obj_ChildTextLabel");
 
-                case TypeNameCase.Upper:
+                case TypeNameCase.Plural:
                     return ResourceHelper.GetString("Msg_ObjChildTextLabelUpper");
 
-                case TypeNameCase.Flat:
+                case TypeNameCase.Genitive:
                     return ResourceHelper.GetString("Msg_ObjChildTextLabelFlat");
 
                 default:

@@ -468,7 +468,7 @@ namespace Brivelin.CyCore.Text
             switch (nameCase)
             {
             // Default name.
-            case TypeNameCase.Default:
+            case TypeNameCase.Genitive:
                 // Resource text for the default name.
                 return ResourceHelper.GetString ("strTextsTypeNameDefault");
             // Plural name.

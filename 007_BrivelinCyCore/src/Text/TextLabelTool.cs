@@ -167,7 +167,7 @@ namespace Brivelin.CyCore.Text
 								{
 									if (baseObject != null)
 									{
-										contextMenu.MenuItems.Add(baseObject.GetTypeName(TypeNameCase.Normal), new EventHandler(ContextMenuItemAction));
+										contextMenu.MenuItems.Add(baseObject.GetTypeName(TypeNameCase.Singular), new EventHandler(ContextMenuItemAction));
 									}
 								}
 							

@@ -65,11 +65,11 @@ namespace Brivelin.CyCore.Tools
         {
             // Prevents re-entry while controls are being set from code.
             if (updatingDialogData)
-                return UpdateDialogDataResult.Ignore;
+                return UpdateDialogDataResult.NoOperation;
 
             ToolPOVData pOVData = Data as ToolPOVData;
             if (pOVData == null)
-                return UpdateDialogDataResult.DataNotFound;
+                return UpdateDialogDataResult.DataTypeInvalid;
 
             updatingDialogData = true;
             UpdateDialogDataResult result;
@@ -110,7 +110,7 @@ namespace Brivelin.CyCore.Tools
                 this.viewCombo.Enabled = pOVData.ViewMaps.Count > 0;
                 this.updateAll.Enabled = pOVData.ViewMaps.Count > 0;
 
-                result = UpdateDialogDataResult.DataWillBeRead;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
 
             SetupLayout();

@@ -372,7 +372,7 @@ namespace Brivelin.CyCore.Editing.AssignProperties
 
 			var data = Data as ChooseTargetData;
 			if(null == data)
-				return UpdateDialogDataResult.InvalidOperation;
+				return UpdateDialogDataResult.DataTypeInvalid;
 
 			updatingDialogData = true;
 			UpdateDialogDataResult result;
