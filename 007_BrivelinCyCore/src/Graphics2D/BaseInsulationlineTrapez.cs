@@ -282,7 +282,7 @@ namespace Brivelin.CyCore.Graphics2D
 
             // The deviation style is rebuilt only for the Deviation line style. The scale factor
             // below is recomputed in every case.
-            if (this.LineProps.LineProps.LineStyle == LineStyle.Deviation)
+            if (this.LineProps.LineProps.LineStyle == LineStyle.CustomTemplateExcursion)
             {
                 // try to create new line style
                 this.deviationStyle = DrawUtil.GdiDeviationLineStyleList.GetGDIDeviationStyle(this.LineProps.LineProps.PenStyle).Clone() as GDIDeviationLineStyle;

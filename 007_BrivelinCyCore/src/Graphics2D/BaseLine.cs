@@ -70,7 +70,7 @@ namespace Brivelin.CyCore.Graphics2D {
 
 			// Only deviation lines carry a deviation style; for every other style the field stays
 			// null and ComputeScaleDeviation returns at once.
-			if (lineProps.LineProps.LineStyle == LineStyle.DeviationLine) {
+			if (lineProps.LineProps.LineStyle == LineStyle.CustomTemplateExcursion) {
 				// get the relevant dev style
 				deviationStyle = (GDIDeviationLineStyle)DrawUtil.GdiDeviationLineStyleList.GetGDIDeviationStyle(lineProps.LineProps.PenStyle).Clone() as GDIDeviationLineStyle;
 			}
@@ -192,7 +192,7 @@ namespace Brivelin.CyCore.Graphics2D {
 			// Deviation lines go to the section view manager when there is one, so the segment can
 			// follow the surface it is clipped to; plain lines in a section are inserted
 			// unclipped.
-			if (LineProps.LineProps.LineStyle == LineStyle.DeviationLine) {
+			if (LineProps.LineProps.LineStyle == LineStyle.CustomTemplateExcursion) {
 				ViewManSection secViewMan = viewMan as ViewManSection;
 
 				// if we're in a section, get the line on the surface to clip to.
@@ -363,7 +363,7 @@ namespace Brivelin.CyCore.Graphics2D {
 
 			// The pen style may have changed in the dialog, so the deviation style is fetched
 			// again before scaling.
-			if (LineProps.LineProps.LineStyle == LineStyle.DeviationLine) {
+			if (LineProps.LineProps.LineStyle == LineStyle.CustomTemplateExcursion) {
 				// get the relevant dev style
 				deviationStyle = (GDIDeviationLineStyle)DrawUtil.GdiDeviationLineStyleList.GetGDIDeviationStyle(LineProps.LineProps.PenStyle).Clone() as GDIDeviationLineStyle;
 			}

@@ -54,11 +54,11 @@ namespace Brivelin.CyCore.Graphics2D
 			{
 				// Arc types start hatched and all other types start filled with the main color;
 				// both get a backward diagonal hatch.
-				this.fillProps.FillStyle = FillStyle.Hatched;
+				this.fillProps.FillStyle = FillStyle.Hatch;
 			}
 			else
 			{
-				this.fillProps.FillStyle = FillStyle.MainColor;
+				this.fillProps.FillStyle = FillStyle.Solid;
 			}
 			this.fillProps.HatchStyle = HatchStyle.BackwardDiagonal;
 		}

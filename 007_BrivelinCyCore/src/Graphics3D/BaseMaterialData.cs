@@ -240,7 +240,7 @@ namespace Brivelin.CyCore.Graphics3D
 			get { return scaleTexcoords; }
 			set { scaleTexcoords = value; }
 		}
-		private PreviewObjectType objectType = PreviewObjectType.Position;
+		private PreviewObjectType objectType = PreviewObjectType.Sphere;
 		public PreviewObjectType ObjectType
 		{
 			get { return objectType; }
@@ -627,7 +627,7 @@ namespace Brivelin.CyCore.Graphics3D
 			if (option != null && option.Value != null)
 				objectType = (PreviewObjectType)(int)option.Value;
 			else
-				objectType = PreviewObjectType.Position;
+				objectType = PreviewObjectType.Sphere;
 
 			return true;
 		}

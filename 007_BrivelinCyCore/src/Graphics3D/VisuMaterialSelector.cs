@@ -101,7 +101,7 @@ namespace Brivelin.CyCore.Graphics3D
             if (this.listView == null)
             {
                 this.listView = new CatalogCategoryListView();
-                this.listView.Category = CatalogCategoryType.Material;
+                this.listView.Category = CatalogCategoryType.Materials;
                 this.listView.KeyDown += new KeyEventHandler(listView_KeyDown);
                 this.listView.DoubleClick += new EventHandler(listView_DoubleClick);
                 this.ultraPopupControlContainer.PopupControl = this.listView;

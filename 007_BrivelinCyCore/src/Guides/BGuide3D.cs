@@ -135,7 +135,7 @@ namespace Brivelin.CyCore.Guides {
 			BaseObjectEventDescription desc = eventArgs.Description;
 
 			switch(desc) {
-				case BaseObjectEventDescription.Modified:
+				case BaseObjectEventDescription.ObjectChanged:
 					if(this.visuContainer != null) {
 						// LockDispose was set when the node was created, so it has to be cleared
 						// first or SceneManager.DisposeSceneNode would not release the node.

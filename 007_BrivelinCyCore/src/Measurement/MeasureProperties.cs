@@ -108,7 +108,7 @@ namespace Brivelin.CyCore.Measurement
             }
             else
             {
-                this.heightFillProps.FillStyle = FillStyle.Pattern;
+                this.heightFillProps.FillStyle = FillStyle.Hatch;
             }
 
 
@@ -797,7 +797,7 @@ namespace Brivelin.CyCore.Measurement
             eventArgs.PrefixIndex = -1;
             if( !this.heightFillProps.ReadDefaults(eventArgs))
             {
-                this.heightFillProps.FillStyle = FillStyle.Pattern;
+                this.heightFillProps.FillStyle = FillStyle.Hatch;
                 this.heightFillProps.FillColor = System.Drawing.Color.Black;
                 this.heightFillProps.BackColor = System.Drawing.Color.White;
                 this.heightFillProps.HatchStyle = HatchStyle.BackwardDiagonal;

@@ -231,7 +231,7 @@ namespace Brivelin.CyCore.Measuring
 				if (option != null)
 				{
 					fillProps.FillStyle = (option.Value != null) ?
-						(FillStyle) option.Value : FillStyle.None;
+						(FillStyle) option.Value : FillStyle.Empty;
 				}
 
 				option = category.Options["MeasuringFillColor"];

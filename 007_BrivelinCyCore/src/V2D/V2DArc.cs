@@ -59,7 +59,7 @@ namespace Brivelin.CyCore.V2D
                 Brush brush = null;
                 // A custom fill style needs a hatch brush built against the view mapping; the
                 // rectangle and shift outputs are not used here.
-                if (fillProperties.FillStyle == FillStyle.Custom)
+                if (fillProperties.FillStyle == FillStyle.CustomHatch)
                 {
                     Rectangle rect;
                     PointF shiftVector;
@@ -103,7 +103,7 @@ namespace Brivelin.CyCore.V2D
                 }
 
                 Pen linePen = null;
-                if (lineProperties.LineStyle == LineStyle.Custom)
+                if (lineProperties.LineStyle == LineStyle.CustomTemplate)
                 {
                     // A custom line style is scaled relative to a fixed 10-unit horizontal
                     // reference line, not to the arc itself.

@@ -142,7 +142,7 @@ namespace Brivelin.CyCore.V2D
                 Pen pen = null;
                 // DIN styles need a reference object so the dash pattern scales with the polygon
                 // width instead of a default length.
-                if (lineProperties.LineStyle == LineStyle.DIN) {
+                if (lineProperties.LineStyle == LineStyle.DIN_128_21) {
                     double totalL = this.poly.GetBBox().Width;
                     V2DObject obj = new V2DLine(new Line2(0, 0, totalL, 0), lineProperties, V2DObjectBehaviorFlags.None);
                     pen = viewMap.CreateScaledPen(lineProperties, graphics, obj);

@@ -647,13 +647,13 @@ namespace Brivelin.CyCore.V2D
 					if (line.BCreate)
 					{
 						LineStyle type = line.LineProps.LineStyle;
-						if (LineStyle.CCustomStyle == type)
+						if (LineStyle.CustomTemplate == type)
 						{
 							Pen defaultPen = CreateDeviationLinePen(viewMap2d, graphics, line.LineProps, width);
 
 							pens.Add(defaultPen);
 						}
-						else if (LineStyle.CDeviationLine == type)
+						else if (LineStyle.CustomTemplateExcursion == type)
 						{
 							Pen defaultPen = CreateDeviationLinePen(viewMap2d, graphics, line.LineProps, width);
 							GDIDeviationLineStyle style = DrawUtil.GdiDeviationLineStyleList.GetGDIDeviationStyle(line.LineProps.PenStyle).Clone() as GDIDeviationLineStyle;
@@ -679,7 +679,7 @@ namespace Brivelin.CyCore.V2D
 		protected virtual void Draw(ViewMap2D viewMap, Graphics graphics)
 		{
 			Brush fillBrush = null;
-			if (fillProperties.FillStyle == FillStyle.Custom)
+			if (fillProperties.FillStyle == FillStyle.CustomHatch)
 			{
 				DrawCutomHatch(viewMap, graphics);
 			}
@@ -704,7 +704,7 @@ namespace Brivelin.CyCore.V2D
 				}
 			}
 			Pen edgePen = null;
-			if (lineProperties.LineStyle == LineStyle.CCustomStyle)
+			if (lineProperties.LineStyle == LineStyle.CustomTemplate)
 			{
 				// Custom line styles build the pen from a probe line as long as the shape's
 				// bounding box width.
