@@ -55,7 +55,7 @@ namespace Brivelin.CyCore.Graphics3D
     /// Required method for Designer support - do not modify 
     /// the contents of this method with the code editor.
     /// </summary>
-    private void InitializeComponent()
+    private void InitializePage()
     {
       System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(ViewPointPropertiesPage));
       this._groupBoxMain = new Infragistics.Win.Misc.UltraGroupBox();

@@ -137,7 +137,7 @@ namespace Brivelin.CyCore.Measuring
 		/// Required method for Designer support - do not modify 
 		/// the contents of this method with the code editor.
 		/// </summary>
-		private void InitializeComponent()
+		private void InitializeControls()
 		{
 			this.PermanentCheckBox = new System.Windows.Forms.CheckBox();
 			this.LineEditPanel = new Brivelin.CyGUI.Drawing.LinePropertiesPreview();

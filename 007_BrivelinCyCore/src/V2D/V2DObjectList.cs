@@ -235,6 +235,15 @@ namespace Brivelin.CyCore.V2D {
         v2dObject.Owner = newOwner;
       }
     }
+
+    /// <summary>
+    /// Transforms every entry by the matrix.
+    /// </summary>
+    public void Transform(Matrix4 matrix) {
+      foreach (V2DObject v2dObject in this) {
+        v2dObject.Transform(matrix);
+      }
+    }
     #endregion // Public Methods
     #region ICloneable Members
     public override object Clone() {

@@ -38,6 +38,20 @@ namespace Brivelin.CyMath.Geo3D
             tag = triangle.Tag;
         }
 
+        /// <summary>
+        /// Copies of the points of a closed polygon with exactly three points, as Triangle2(Poly2).
+        /// </summary>
+        public Triangle3(Poly3 poly)
+        {
+            if (poly == null)
+                throw new Brivelin.PrilaZo.BaseArgumentNullException("poly");
+            if (!poly.Closed || poly.PointCount != 3)
+                throw new Brivelin.PrilaZo.BaseInvalidOperationException("Polygon must have three points and must be closed");
+            p1 = new Vector3(poly.Points[0]);
+            p2 = new Vector3(poly.Points[1]);
+            p3 = new Vector3(poly.Points[2]);
+        }
+
         public Triangle3(Triangle3 triangle)
             : this(new Vector3(triangle.p1), new Vector3(triangle.p2), new Vector3(triangle.p3))
         {
