@@ -109,6 +109,39 @@ namespace Brivelin.CyMath.Geo3D
             contours.Add(poly);
         }
 
+        /// <summary>
+        /// Adds the contour as it is, as Poly2Ex.AddPoly (AddContour and AddHole close it).
+        /// </summary>
+        public void AddPoly(Poly3 poly)
+        {
+            if (poly == null)
+                throw new BaseArgumentNullException("poly");
+            contours.Add(poly);
+        }
+
+        /// <summary>
+        /// Dissects the polygon in its own plane, as Poly2Ex.Dissect: the contours are turned so
+        /// the plane lies parallel to XY, dissected there, and the pieces turned back.
+        /// </summary>
+        public DissectionResult3 Dissect()
+        {
+            Matrix4 toWorld = new Matrix4();
+            toWorld.InitNormalRotated(Util.AxisType.ZAxis, GetPolygonPlane().Normal);
+            Matrix4 toPlane = toWorld.Inverse();
+            Poly2List flat = new Poly2List(contours.Count);
+            double z = 0.0;
+            foreach (Poly3 p in contours)
+            {
+                Poly3 turned = new Poly3(p);
+                turned.Transform(toPlane);
+                if (turned.PointCount > 0)
+                    z = turned.Points[0].z;
+                flat.Add(new Poly2(turned));
+            }
+            DissectionResult2 result = new Poly2Ex(flat).Dissect();
+            return new DissectionResult3(result, Matrix4.Multiply(Matrix4.Translation(0.0, 0.0, z), toWorld));
+        }
+
         public void AddHole(Poly3 poly)
         {
             poly.Closed = true;
