@@ -141,7 +141,7 @@ namespace Brivelin.CyCore.Text
 					Count = 0;
 				}
 			}
-			else if (baseClassResult == Result.NeedsMorePoints)
+			else if (baseClassResult == Result.GoOn)
 			{
 				// After the first point, find which object it hits; with no hit the tool resets
 				// and waits for a new first point.

@@ -165,7 +165,7 @@ namespace Brivelin.CyCore.Tools
         {
             // A result of Undefined means the tool did not finish, so it stays on the tool stack.
             Tool.Result result = ParentTool.Finish(false);
-            if (result != Tool.Result.Undefined)
+            if (result != Tool.Result.GoOn)
                 ParentTool.Document.ToolStack.Pop(result);
         }
 
