@@ -88,7 +88,7 @@ namespace Brivelin.CyCore.Export
 		public ReportData() 
 		{ 
 			CyDialogDefaultsEventArgs eventArgs = new CyDialogDefaultsEventArgs();
-			eventArgs.ConfigCategory = GlobalConfig.Categories[GlobalConfig.GetCategoryName(CyConfigCategoryType.XmlGlobalPreferences, this)];
+			eventArgs.ConfigCategory = GlobalConfig.Categories[GlobalConfig.GetCategoryName(CyConfigCategoryType.DefaultDialogData, this)];
 			ReadDefaults(eventArgs);
 		}
 		public ReportData(ReportData source) 

@@ -736,7 +736,7 @@ namespace Brivelin.CyCore.Graphics3D
 			CopyValuesFrom(Empty);
 
 			CyDialogDefaultsEventArgs eventArgs = new CyDialogDefaultsEventArgs();
-			eventArgs.ConfigCategory = GlobalConfig.Categories[GetCategoryName(CyConfigCategoryType.CyCore_Graphics3D_Materials)];
+			eventArgs.ConfigCategory = GlobalConfig.Categories[GetCategoryName(CyConfigCategoryType.DefaultDialogData)];
 
 			bool result = ReadDefaults(eventArgs);
 

@@ -16,7 +16,7 @@ namespace Brivelin.CyCore.Tools
         public ToolOptionsWindow()
         {
             this.InitializeComponent();
-            m_persistFormProps = new CyPersistFormProps(this,CyPersistFormProps.PersistType.Program,null,Application.MDIForm.ClientRectangle,true,	"ToolOptionsWindow");
+            m_persistFormProps = new CyPersistFormProps(this,CyPersistFormProps.PersistType.PositionOnly,null,Application.MDIForm.ClientRectangle,true,	"ToolOptionsWindow");
         }
 
         public bool UserClosed

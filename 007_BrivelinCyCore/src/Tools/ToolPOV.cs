@@ -48,7 +48,7 @@ namespace Brivelin.CyCore.Tools
         // The category is looked up by the dialog data type, so the last used height, tilt, field
         // of view and projection come back; a failed read leaves the constructor defaults in
         // place.
-        defaultsArgs.ConfigCategory = GlobalConfig.Categories[GlobalConfig.GetCategoryName(Brivelin.PrilaZo.Configuration.CyConfigCategoryType.Dialog, dlgData)];
+        defaultsArgs.ConfigCategory = GlobalConfig.Categories[GlobalConfig.GetCategoryName(Brivelin.PrilaZo.Configuration.CyConfigCategoryType.DefaultDialogData, dlgData)];
         bool bRet = dlgData.ReadDefaults(defaultsArgs);
 
         // Null when the current view is not 3D, and a null target later means a new 3D view is

@@ -299,7 +299,7 @@ namespace Brivelin.CyCore.Tools
         private readonly Vector3 m_referencePoint = new Vector3();
         private void ReadConfigSettings()
         {
-            string fullCategoryName = GlobalConfig.GetCategoryName(CyConfigCategoryType.Document, this);
+            string fullCategoryName = GlobalConfig.GetCategoryName(CyConfigCategoryType.DefaultData, this);
 
             CyConfigCategory cat = GlobalConfig.Categories[fullCategoryName];
             if (cat != null)

@@ -153,7 +153,7 @@ namespace Brivelin.CyCore.Tools
             ToolPlaceObject toolplaceobject = Tool;
             if (toolplaceobject != null) {
                 // save as default 
-                string withoutProperties = GlobalConfig.GetCategoryName(CyConfigCategoryType.Tool, toolplaceobject);
+                string withoutProperties = GlobalConfig.GetCategoryName(CyConfigCategoryType.DefaultData, toolplaceobject);
                 // The true argument is passed when looking up the category and each option; a null
                 // result is still checked, and nothing is written for it.
                 CyConfigCategory cat = GlobalConfig.Categories[withoutProperties, true];

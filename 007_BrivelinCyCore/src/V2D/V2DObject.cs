@@ -26,6 +26,11 @@ namespace Brivelin.CyCore.V2D {
     /// </summary>
     protected BaseObject owner;
     /// <summary>
+    /// The drawing priority of objects made without one: the middle of the 0..20 range, the
+    /// default of BaseObject too.
+    /// </summary>
+    public const int DefaultPriority = 10;
+    /// <summary>
     ///  priority to be used during drawing of this V2DObject.
     /// </summary>
     protected int drawingPriority;

@@ -221,9 +221,9 @@ namespace Brivelin.CyCore.V2D
 			// Every type that reaches the switch, including any added later, falls through to the
 			// same 0.7 scale.
 			switch ( modificationType ) {
-			case V2DTextModificationType.Super:
-			case V2DTextModificationType.Sub:
-			case V2DTextModificationType.Italic:
+			case V2DTextModificationType.Superscript:
+			case V2DTextModificationType.Subscript:
+			case V2DTextModificationType.ReScale:
 			default:
 				scale = .7;
 				break;

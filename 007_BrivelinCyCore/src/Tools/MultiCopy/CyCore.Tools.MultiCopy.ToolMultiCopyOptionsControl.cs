@@ -133,22 +133,22 @@ namespace Brivelin.CyCore.Tools.MultiCopy
             // flag is set.
             if (!FlagSet.AllFlagsSet(m_pOptions.Permissions, MultiCopyPermissionFlags.PlaneXY))
             {
-                RemoveItem(m_optionsetPlane, (int)PlaneType.ePlaneXY);
+                RemoveItem(m_optionsetPlane, (int)PlaneType.PlaneXY);
             }
 
             if (!FlagSet.AllFlagsSet(m_pOptions.Permissions, MultiCopyPermissionFlags.PlaneXZ))
             {
-                RemoveItem(m_optionsetPlane, (int)PlaneType.ePlaneXZ);
+                RemoveItem(m_optionsetPlane, (int)PlaneType.PlaneXZ);
             }
 
             if (!FlagSet.AllFlagsSet(m_pOptions.Permissions, MultiCopyPermissionFlags.PlaneYZ))
             {
-                RemoveItem(m_optionsetPlane, (int)PlaneType.ePlaneYZ);
+                RemoveItem(m_optionsetPlane, (int)PlaneType.PlaneYZ);
             }
 
             if (!FlagSet.AllFlagsSet(m_pOptions.Permissions, MultiCopyPermissionFlags.PlaneSelf))
             {
-                RemoveItem(m_optionsetPlane, (int)PlaneType.ePlaneSelf);
+                RemoveItem(m_optionsetPlane, (int)PlaneType.PlaneSelf);
             }
 
             if (!FlagSet.AllFlagsSet(m_pOptions.Permissions, MultiCopyPermissionFlags.DirectionIncreaseAngle))
