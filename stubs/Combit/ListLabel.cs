@@ -10,9 +10,9 @@ using System.Windows.Forms;
 
 namespace combit.Reporting
 {
-    public enum LlProject { List = 1, Label = 2, Card = 3 }
+    public enum LlProject { List = 1, Label = 2, Card = 3, FileAlsoNew = 0x8000 }
     public enum LlPrintMode { Normal = 0, Export = 4, Preview = 1 }
-    public enum LlBoxType { None = 0, StandardWait = 1, StandardAbort = 2 }
+    public enum LlBoxType { None = 0, StandardWait = 1, StandardAbort = 2, EmptyWait = 3 }
     public enum LlAutoMasterMode { None, AsFields, AsVariables }
     public enum LlExportTarget { Pdf, Preview, Rtf, Html, Xlsx }
     public enum LlOptionString { ExportsAllowed = 36, ExportFile = 46 }
@@ -21,6 +21,18 @@ namespace combit.Reporting
     public enum LlButtonState { Default, Enabled, Disabled, Hidden }
     public enum LlUnits { SysDefault, Millimeter_1_100, Inch_1_1000, Millimeter_1_10 }
     public enum DataBindingMode { Generic, DelayLoad }
+    public enum LlLanguage { Default, German, English, French }
+    public enum LlExtensionType { Export }
+    public enum LlPrintOptionString { Export, PrintDestinationFilename }
+
+    public class ExpressionErrorEventArgs : EventArgs
+    {
+        public ExpressionErrorEventArgs(string expression, string error) { Expression = expression; Error = error; }
+        public string Expression { get; }
+        public string Error { get; }
+    }
+    public delegate void ExpressionErrorHandler(object sender, ExpressionErrorEventArgs e);
+    public delegate void DefinePrintOptionsHandler(object sender, EventArgs e);
 
     public class AutoDefineNewPageEventArgs : EventArgs
     {
@@ -30,6 +42,8 @@ namespace combit.Reporting
     public delegate void AutoDefineNewPageHandler(object sender, AutoDefineNewPageEventArgs e);
 
     public class ListLabelException : Exception { public ListLabelException(string message) : base(message) { } }
+    public class LL_User_Aborted_Exception : ListLabelException { public LL_User_Aborted_Exception() : base("Aborted by the user.") { } }
+    public class LL_CannotCreateTempFile_Exception : ListLabelException { public LL_CannotCreateTempFile_Exception(string message) : base(message) { } }
 
     /// <summary>Named values given to the report.</summary>
     public class VariableCollection : IEnumerable<KeyValuePair<string, string>>
@@ -85,6 +99,15 @@ namespace combit.Reporting
         internal readonly Dictionary<LlOptionString, string> Options = new Dictionary<LlOptionString, string>();
         public int LlSetOptionString(LlOptionString option, string value) { Options[option] = value; return 0; }
         public string LlGetOptionString(LlOptionString option) { Options.TryGetValue(option, out var v); return v ?? ""; }
+        /// <summary>Export parameters by format and name; DefOutputFilePath and DefOutputFileName give the output file.</summary>
+        internal readonly Dictionary<string, string> ExportParameters = new Dictionary<string, string>();
+        public int LlXSetParameter(LlExtensionType type, string format, string name, string value) { ExportParameters[name] = value; return 0; }
+        /// <summary>PrintDestinationFilename is the output file of the next print.</summary>
+        public int LlPrintSetOptionString(LlPrintOptionString option, string value)
+        {
+            if (option == LlPrintOptionString.PrintDestinationFilename) Options[LlOptionString.ExportFile] = value;
+            return 0;
+        }
     }
 
     public class ListLabel : Component
@@ -117,6 +140,12 @@ namespace combit.Reporting
         public DesignerWorkspace DesignerWorkspace { get; } = new DesignerWorkspace();
         public DataBindingMode NewDataBindingMode { get; set; }
         public event AutoDefineNewPageHandler AutoDefineNewPage;
+        public LlLanguage Language { get; set; }
+        public string AutoProjectFile { get; set; }
+        /// <summary>Raised before each print, so the caller can set the print options.</summary>
+        public event DefinePrintOptionsHandler DefinePrintOptions;
+        /// <summary>The stand-in evaluates no expressions, so it never raises this.</summary>
+        public event ExpressionErrorHandler ExpressionError { add { } remove { } }
 
         public void SetDataBinding(object source, string dataMember) { dataSource = source; }
 
@@ -127,10 +156,17 @@ namespace combit.Reporting
 
         public void Print(int userData, LlProject project, string projectFile, bool showFileSelect, LlPrintMode mode, LlBoxType box, IntPtr window, string boxTitle, bool showPrintOptions, string tempPath)
         {
+            DefinePrintOptions?.Invoke(this, EventArgs.Empty);
             Write(projectFile, Core.LlGetOptionString(LlOptionString.ExportFile));
         }
 
         public void Export(ExportConfiguration config) { Write(config.ProjectFile, config.ExportFile); }
+
+        /// <summary>The report designer is not part of the stand-in.</summary>
+        public void Design(int userData, IntPtr window, string title, LlProject project, string projectFile, bool showFileSelect)
+        {
+            Design(userData, project, projectFile, showFileSelect);
+        }
 
         /// <summary>The report designer is not part of the stand-in.</summary>
         public void Design(int userData, LlProject project, string projectFile, bool showFileSelect)

@@ -1,4 +1,5 @@
 using System;
+using combit.Reporting;
 using System.Data;
 using System.Diagnostics;
 using System.IO;
@@ -79,7 +80,7 @@ namespace Brivelin.CyCore.Export
 
 		protected bool GetExportFile()
 		{
-			CySaveFileDialog saveFileDlg = new CySaveFileDialog(CyFileType.Export, IOManager.IORegistry[CyFileType.Export].Writers);
+			CySaveFileDialog saveFileDlg = new CySaveFileDialog(CyFileType.Report, IOManager.IORegistry[CyFileType.Report].Writers);
 			saveFileDlg.InitialFile = Props.ExportFile;
 			DialogResult result = saveFileDlg.ShowDialog();
 			if (result != DialogResult.OK)
@@ -109,7 +110,7 @@ namespace Brivelin.CyCore.Export
 				// A path that does not exist is taken as relative to the first default template
 				// folder. If it is still missing, isDefaultFile is passed on to the print or
 				// design call.
-				templFile = Path.Combine(IOManager.IORegistry[CyFileType.Template].DefaultPaths[0].Path, templFile);
+				templFile = Path.Combine(IOManager.IORegistry[CyFileType.ReportTemplate].DefaultPaths[0].Path, templFile);
 				try
 				{
 					if(!File.Exists(templFile))
@@ -213,7 +214,7 @@ namespace Brivelin.CyCore.Export
 			bool isDefaultFile = false;
 			if(!File.Exists(templFile))
 			{
-				templFile = Path.Combine(IOManager.IORegistry[CyFileType.Template].DefaultPaths[0].Path, templFile);
+				templFile = Path.Combine(IOManager.IORegistry[CyFileType.ReportTemplate].DefaultPaths[0].Path, templFile);
 				try
 				{
 					if(!File.Exists(templFile))
