@@ -935,17 +935,17 @@ namespace Brivelin.CyCore.Graphics3D
 				{
 					FileEmbeddingType embeddingType = (FileEmbeddingType)(((DocumentWriter)sc.CurrentWriter).WriterOptions[CyCoreDefs.DocumentWriterOptions.ObjectEmbedding]);
 
-					if (embeddingType == FileEmbeddingType.Embedded)
+					if (embeddingType == FileEmbeddingType.Always)
 					{
 						// embed all
 						embedded = true;
 					}
-					else if (embeddingType == FileEmbeddingType.Linked)
+					else if (embeddingType == FileEmbeddingType.Never)
 					{
 						// embed nothing
 						embedded = false;
 					}
-					else if (embeddingType == FileEmbeddingType.AutoLinkInternal || embeddingType == FileEmbeddingType.AutoLinkInternalLimit)
+					else if (embeddingType == FileEmbeddingType.OnlyIfNotFound || embeddingType == FileEmbeddingType.OnlyIfNotLocal)
 					{
 						// embed only if the object is not in a default path
 						embedded = (IOManager.IORegistry[CyFileType.Object].DefaultPaths.GetAbsolutePath(fileName) == null);
