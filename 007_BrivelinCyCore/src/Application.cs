@@ -152,6 +152,17 @@ namespace Brivelin.CyCore
 			}
 		}
 		/// <summary>
+		/// the application's own licence component; null until the licence state is read
+		/// </summary>
+		internal static A.TA a_;
+		internal static A.TA ApplicationInformation
+		{
+			get
+			{
+				return a_;
+			}
+		}
+		/// <summary>
 		/// version
 		/// </summary>
 		/// 

@@ -393,7 +393,7 @@ namespace Brivelin.CyCore.Licensing
 
 		///	<summary>Initializes a new instance of the <see cref="LicenseComponentListBoxItem"/> class.</summary>
 		///	<param name="licenseComponent">A license component which should associated with this <see cref="LicenseComponentListBoxItem"/>.</param>
-		internal LicenseComponentListBoxItem(TmpPlugIn licenseComponent) {
+		internal LicenseComponentListBoxItem(A.TA licenseComponent) {
 			// check component
 			if (licenseComponent == null)
 				return;
@@ -401,8 +401,8 @@ namespace Brivelin.CyCore.Licensing
             // set license icon
             this.licenseIcon = ResourceHelper.LoadBitmap(2200);
 			// set members
-			this.itemName = licenseComponent.Name;
-			this.itemDescription = licenseComponent.Description;
+			this.itemName = licenseComponent.Text;
+			this.itemDescription = licenseComponent.ManageDescription;
 			this.itemVersion = licenseComponent.Version;
 			// The component is stored both as ILicenseComponent and, when it implements it, as
 			// ILicenseComponentDialog.
