@@ -105,28 +105,28 @@ namespace Brivelin.CyCore
 			// 
 			// label1
 			// 
-			resources.ApplyResources(this.label1, com.l1cv2.l1.L(28817));
-			this.label1.Name = com.l1cv2.l1.L(28817);
+			resources.ApplyResources(this.label1, L1cr.L(28817));
+			this.label1.Name = L1cr.L(28817);
 			// 
 			// levelEditor
 			// 
 			this.levelEditor.BackColor = System.Drawing.Color.Transparent;
-			resources.ApplyResources(this.levelEditor, com.l1cv2.l1.L(28806));
+			resources.ApplyResources(this.levelEditor, L1cr.L(28806));
 			this.levelEditor.MaxValue = 10000;
 			this.levelEditor.MinValue = -10000;
-			this.levelEditor.Name = com.l1cv2.l1.L(28806);
+			this.levelEditor.Name = L1cr.L(28806);
 			this.levelEditor.Value = 1;
 			this.levelEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Normal;
 			// 
 			// label2
 			// 
-			resources.ApplyResources(this.label2, com.l1cv2.l1.L(28853));
-			this.label2.Name = com.l1cv2.l1.L(28853);
+			resources.ApplyResources(this.label2, L1cr.L(28853));
+			this.label2.Name = L1cr.L(28853);
 			// 
 			// textBoxName
 			// 
-			resources.ApplyResources(this.textBoxName, com.l1cv2.l1.L(28232));
-			this.textBoxName.Name = com.l1cv2.l1.L(28232);
+			resources.ApplyResources(this.textBoxName, L1cr.L(28232));
+			this.textBoxName.Name = L1cr.L(28232);
 			// 
 			// GroupPropertiesPage
 			// 
@@ -134,7 +134,7 @@ namespace Brivelin.CyCore
 			this.Controls.Add(this.levelEditor);
 			this.Controls.Add(this.label2);
 			this.Controls.Add(this.textBoxName);
-			this.Name = com.l1cv2.l1.L(28840);
+			this.Name = L1cr.L(28840);
 			resources.ApplyResources(this, "$this");
 			((System.ComponentModel.ISupportInitialize)(this.levelEditor)).EndInit();
 			((System.ComponentModel.ISupportInitialize)(this.textBoxName)).EndInit();

@@ -132,17 +132,17 @@ namespace Brivelin.CyCore
 			this.ultraGroupBox2.Controls.Add(this.label2);
 			this.ultraGroupBox2.Controls.Add(this.label3);
 			this.ultraGroupBox2.Controls.Add(this.label4);
-			resources.ApplyResources(this.ultraGroupBox2, l1cr.L(34090));
-			this.ultraGroupBox2.Name = l1cr.L(34090);
+			resources.ApplyResources(this.ultraGroupBox2, L1cr.L(34090));
+			this.ultraGroupBox2.Name = L1cr.L(34090);
 			// 
 			// rotationEditor
 			// 
 			this.rotationEditor.BackColor = System.Drawing.Color.Transparent;
 			this.rotationEditor.DecimalPlaces = 3;
 			this.rotationEditor.LabelWidth = 26;
-			resources.ApplyResources(this.rotationEditor, l1cr.L(34107));
+			resources.ApplyResources(this.rotationEditor, L1cr.L(34107));
 			this.rotationEditor.MaxValue = 6.283185;
-			this.rotationEditor.Name = l1cr.L(34107);
+			this.rotationEditor.Name = L1cr.L(34107);
 			this.rotationEditor.Value = 1;
 			this.rotationEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Angle;
 			// 
@@ -151,10 +151,10 @@ namespace Brivelin.CyCore
 			this.yEditor.BackColor = System.Drawing.Color.Transparent;
 			this.yEditor.DecimalPlaces = 2;
             this.yEditor.LabelWidth = 26;
-			resources.ApplyResources(this.yEditor, l1cr.L(34123));
+			resources.ApplyResources(this.yEditor, L1cr.L(34123));
 			this.yEditor.MaxValue = 100000;
 			this.yEditor.MinValue = -100000;
-			this.yEditor.Name = l1cr.L(34123);
+			this.yEditor.Name = L1cr.L(34123);
 			this.yEditor.Value = 1;
             this.yEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Normal;
 			// 
@@ -163,32 +163,32 @@ namespace Brivelin.CyCore
 			this.xEditor.BackColor = System.Drawing.Color.Transparent;
 			this.xEditor.DecimalPlaces = 2;
 			this.xEditor.LabelWidth = 26;
-			resources.ApplyResources(this.xEditor, l1cr.L(34137));
+			resources.ApplyResources(this.xEditor, L1cr.L(34137));
 			this.xEditor.MaxValue = 100000;
 			this.xEditor.MinValue = -100000;
-			this.xEditor.Name = l1cr.L(34137);
+			this.xEditor.Name = L1cr.L(34137);
 			this.xEditor.Value = 1;
             this.xEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Normal;
 			// 
 			// label2
 			// 
-			resources.ApplyResources(this.label2, l1cr.L(34151));
-			this.label2.Name = l1cr.L(34151);
+			resources.ApplyResources(this.label2, L1cr.L(34151));
+			this.label2.Name = L1cr.L(34151);
 			// 
 			// label3
 			// 
-			resources.ApplyResources(this.label3, l1cr.L(34179));
-			this.label3.Name = l1cr.L(34179);
+			resources.ApplyResources(this.label3, L1cr.L(34179));
+			this.label3.Name = L1cr.L(34179);
 			// 
 			// label4
 			// 
-			resources.ApplyResources(this.label4, l1cr.L(34194));
-			this.label4.Name = l1cr.L(34194);
+			resources.ApplyResources(this.label4, L1cr.L(34194));
+			this.label4.Name = L1cr.L(34194);
 			// 
 			// NorthArrowPropertiesPage
 			// 
 			this.Controls.Add(this.ultraGroupBox2);
-			this.Name = l1cr.L(34222);
+			this.Name = L1cr.L(34222);
 			resources.ApplyResources(this, "$this");
 			((System.ComponentModel.ISupportInitialize)(this.ultraGroupBox2)).EndInit();
 			this.ultraGroupBox2.ResumeLayout(false);
