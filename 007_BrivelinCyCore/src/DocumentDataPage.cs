@@ -42,7 +42,7 @@ namespace Brivelin.CyCore
          // back in while a transfer is running.
          if (updatingDialogData)
          {
-            return UpdateDialogDataResult.Busy;
+            return UpdateDialogDataResult.NoOperation;
          }
 
          DocumentData doc_data = Data as DocumentData;
@@ -50,7 +50,7 @@ namespace Brivelin.CyCore
          {
             // Fails without touching the controls when the bound data is missing or is not a
             // DocumentData.
-            return UpdateDialogDataResult.Conversion;
+            return UpdateDialogDataResult.DataInvalid;
          }
 
          updatingDialogData = true;
@@ -66,14 +66,14 @@ namespace Brivelin.CyCore
             // stored date would throw here.
             this.dtLastEdit.Value = doc_data.LastEditDate;
 
-            result = UpdateDialogDataResult.Updated;
+            result = UpdateDialogDataResult.DialogUpdated;
          }
          else
          {
             doc_data.Name         = this.tbName.Text;
             doc_data.LastEditUser = this.tbDocOwner.Text;
             doc_data.LastEditDate = this.dtLastEdit.Value;
-            result                = UpdateDialogDataResult.Success;
+            result                = UpdateDialogDataResult.DataValidated;
          }
 
          // The flag is only cleared on a normal return. An exception above leaves it set, and

@@ -45,12 +45,12 @@ namespace Brivelin.CyCore
 			// events can call back into it.
 			if (this.updatingDialogData)
 			{
-				return Brivelin.CyGUI.Base.UpdateDialogDataResult.None;
+				return Brivelin.CyGUI.Base.UpdateDialogDataResult.NoOperation;
 			}
 			Brivelin.CyCore.FoilProperties data = base.Data as Brivelin.CyCore.FoilProperties;
 			if (data == null)
 			{
-				return Brivelin.CyGUI.Base.UpdateDialogDataResult.NoValidData;
+				return Brivelin.CyGUI.Base.UpdateDialogDataResult.DataInvalid;
 			}
 			this.updatingDialogData = true;
 			Brivelin.CyGUI.Base.UpdateDialogDataResult nameChanged;
@@ -61,11 +61,11 @@ namespace Brivelin.CyCore
 				data.Level = this.levelEditor.Value;
 				// The result is NameChanged whenever the page writes data back, even if the name
 				// stayed the same.
-				nameChanged = Brivelin.CyGUI.Base.UpdateDialogDataResult.NameChanged;
+				nameChanged = Brivelin.CyGUI.Base.UpdateDialogDataResult.DataValidated;
 			}
 			else
 			{
-				nameChanged = Brivelin.CyGUI.Base.UpdateDialogDataResult.DialogDataUpdated;
+				nameChanged = Brivelin.CyGUI.Base.UpdateDialogDataResult.DialogUpdated;
 				this.nameEditor.Text = data.ObjectName;
 				this.levelEditor.Value = data.Level;
 			}

@@ -52,14 +52,14 @@ namespace Brivelin.CyCore
 		{
 			if (updatingDialogData)
 			{
-				return UpdateDialogDataResult.Nothing;
+				return UpdateDialogDataResult.NoOperation;
 			}
 
 			GroupProperties groupProperties = Data as GroupProperties;
 
 			if (groupProperties == null)
 			{
-				return UpdateDialogDataResult.NoDataReferenceSet;
+				return UpdateDialogDataResult.DataInvalid;
 			}
 
 			updatingDialogData = true;
@@ -71,11 +71,11 @@ namespace Brivelin.CyCore
 				groupProperties.ObjectName = textBoxName.Text;
 				groupProperties.Level = levelEditor.Value;
 
-				result = UpdateDialogDataResult.DataReference;
+				result = UpdateDialogDataResult.DataValidated;
 			}
 			else
 			{
-				result = UpdateDialogDataResult.Dialog;
+				result = UpdateDialogDataResult.DialogUpdated;
 
 				textBoxName.Text = groupProperties.ObjectName;
 				levelEditor.Value = groupProperties.Level;

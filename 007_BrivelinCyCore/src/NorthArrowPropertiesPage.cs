@@ -55,7 +55,7 @@ namespace Brivelin.CyCore
 		{
 			if (updatingDialogData)
 			{
-				return UpdateDialogDataResult.Nothing;
+				return UpdateDialogDataResult.NoOperation;
 			}
 
 			// The flag is set before the data check, so the early return below has to clear it
@@ -67,7 +67,7 @@ namespace Brivelin.CyCore
 			if (northArrowProperties == null)
 			{
 				updatingDialogData = false;
-				return UpdateDialogDataResult.NoDataReferenceSet;
+				return UpdateDialogDataResult.DataInvalid;
 			}
 			
 			UpdateDialogDataResult result;
@@ -84,7 +84,7 @@ namespace Brivelin.CyCore
 				northArrowProperties.Position.x = xEditor.Value;
 				northArrowProperties.Position.y = yEditor.Value;
 
-				result = UpdateDialogDataResult.DataReference;
+				result = UpdateDialogDataResult.DataValidated;
 			}
 			else
 			{
@@ -93,7 +93,7 @@ namespace Brivelin.CyCore
 				xEditor.Value = northArrowProperties.Position.x;
 				yEditor.Value = northArrowProperties.Position.y;
 
-				result = UpdateDialogDataResult.Dialog;
+				result = UpdateDialogDataResult.DialogUpdated;
 			}
 
 			updatingDialogData = false;

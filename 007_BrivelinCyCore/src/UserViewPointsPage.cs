@@ -164,7 +164,7 @@ namespace Brivelin.CyCore
     protected override UpdateDialogDataResult UpdateDialogData(bool updateDialogData) {
       //protection against recursive calls
       if(updatingDialogData) {
-        return UpdateDialogDataResult.NothingChanged;
+        return UpdateDialogDataResult.NoOperation;
       }
       updatingDialogData = true;
 
@@ -172,10 +172,10 @@ namespace Brivelin.CyCore
       ViewPointsData datatype = (Data as ViewPointsData);
       if(datatype == null) {
         updatingDialogData = false;
-        return UpdateDialogDataResult.NoData;
+        return UpdateDialogDataResult.DataInvalid;
       }
 
-      UpdateDialogDataResult result = UpdateDialogDataResult.UnKnown;
+      UpdateDialogDataResult result = UpdateDialogDataResult.NoOperation;
       //we use this when we want to restore a page
       if(updateDialogData) {
         // Cleared first so unchecking a node drops it from the removal set.
@@ -201,10 +201,10 @@ namespace Brivelin.CyCore
             }
           }
         }
-        result = UpdateDialogDataResult.ControlsUpdated;
+        result = UpdateDialogDataResult.DataValidated;
       }
       else {
-        result = UpdateDialogDataResult.DataUpdated;
+        result = UpdateDialogDataResult.DialogUpdated;
       }
       updatingDialogData = false;
       // Remove is enabled only while at least one viewpoint is checked.

@@ -40,14 +40,14 @@ namespace Brivelin.CyCore
             // Guards against re-entry while the city list is being rebuilt or fields are copied.
             if (updatingDialogData)
             {
-                return UpdateDialogDataResult.Unchanged;
+                return UpdateDialogDataResult.NoOperation;
             }
 
             WorldPositionData data = this.Data as WorldPositionData;
 
             if (data == null)
             {
-                return UpdateDialogDataResult.InitFailed;
+                return UpdateDialogDataResult.DataInvalid;
             }
 
             updatingDialogData = true;
@@ -71,11 +71,11 @@ namespace Brivelin.CyCore
                     data.TimeZone = item.TimeZone;
                 }
 
-                result = UpdateDialogDataResult.Changed;
+                result = UpdateDialogDataResult.DataValidated;
             }
             else
             {
-                result = UpdateDialogDataResult.Updated;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
 
             updatingDialogData = false;

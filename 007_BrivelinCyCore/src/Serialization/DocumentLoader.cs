@@ -14,6 +14,7 @@ namespace Brivelin.CyCore.Serialization
 	using Brivelin.MeltaBex.Files;
 	using Brivelin.MeltaBex.Public;
 	using Brivelin.CyCore.Collections;
+	using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 
 	/// <summary>
 	/// Documentloader

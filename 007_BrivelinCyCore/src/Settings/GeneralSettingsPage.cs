@@ -42,12 +42,12 @@ namespace Brivelin.CyCore.Settings
             // into the update.
             if (this.updatingDialogData)
             {
-                return UpdateDialogDataResult.Nothing;
+                return UpdateDialogDataResult.NoOperation;
             }
             GeneralSettings settings = this.Data as GeneralSettings;
             if (settings == null)
             {
-                return UpdateDialogDataResult.DataNull;
+                return UpdateDialogDataResult.DataInvalid;
             }
 
             this.updatingDialogData = true;
@@ -58,12 +58,12 @@ namespace Brivelin.CyCore.Settings
             if (updateDialogData == false)  // Daten an Controls übergeben
             {
                 this.checkBoxUseWindowsFileDialog.Checked = settings.UseWindowsFileDialog;
-                result = UpdateDialogDataResult.Updated;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
             else // Controls an Daten übergeben
             {
                 settings.UseWindowsFileDialog = this.checkBoxUseWindowsFileDialog.Checked;
-                result = UpdateDialogDataResult.Changed;
+                result = UpdateDialogDataResult.DataValidated;
             }
 
             // The flag is reset before returning so later updates run again.

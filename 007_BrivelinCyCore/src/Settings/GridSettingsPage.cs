@@ -77,7 +77,7 @@ namespace Brivelin.CyCore.Settings
         override protected UpdateDialogDataResult UpdateDialogData(
             bool updateDialogData)
         {
-            UpdateDialogDataResult r = UpdateDialogDataResult.None;
+            UpdateDialogDataResult r = UpdateDialogDataResult.NoOperation;
 
             // This flag blocks re-entry while controls are being set, since their change events
             // fire again during the update.
@@ -89,7 +89,7 @@ namespace Brivelin.CyCore.Settings
             GridSettings settings = Data as GridSettings;
             if (settings == null)
             {
-                return UpdateDialogDataResult.Error;
+                return UpdateDialogDataResult.DataInvalid;
             }
 
             updatingDialogData = true;
@@ -125,7 +125,7 @@ namespace Brivelin.CyCore.Settings
                 m_radialLengthCheck.Checked = settings.RadialLengthDivision;
                 m_radialPointCheck.Checked = settings.RadialProjectPoint;
 
-                r = UpdateDialogDataResult.Success;
+                r = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -161,7 +161,7 @@ namespace Brivelin.CyCore.Settings
                 settings.RadialLengthDivision = m_radialLengthCheck.Checked;
                 settings.RadialProjectPoint = m_radialPointCheck.Checked;
 
-                r = UpdateDialogDataResult.Modified;
+                r = UpdateDialogDataResult.DataValidated;
             }
 
             #region enabling controls

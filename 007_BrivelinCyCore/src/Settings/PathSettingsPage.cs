@@ -148,7 +148,7 @@ namespace Brivelin.CyCore.Settings
         override protected UpdateDialogDataResult UpdateDialogData(
             bool updateDialogData)
         {
-            UpdateDialogDataResult r = UpdateDialogDataResult.None;
+            UpdateDialogDataResult r = UpdateDialogDataResult.NoOperation;
 
             // Guards against re-entry while the lists are being rebuilt.
             if (this.updatingDialogData)
@@ -159,7 +159,7 @@ namespace Brivelin.CyCore.Settings
             PathSettings settings = Data as PathSettings;
             if (settings == null)
             {
-                return UpdateDialogDataResult.Error;
+                return UpdateDialogDataResult.DataInvalid;
             }
 
             updatingDialogData = true;
@@ -203,7 +203,7 @@ namespace Brivelin.CyCore.Settings
                     }
                 }
 
-                r = UpdateDialogDataResult.Modified;
+                r = UpdateDialogDataResult.DataValidated;
             }
             else
             {
@@ -229,7 +229,7 @@ namespace Brivelin.CyCore.Settings
                     int r_m = m_textureControl.PathListItems.Add(pathItem);
                 }
 
-                r = UpdateDialogDataResult.Success;
+                r = UpdateDialogDataResult.DialogUpdated;
             }
 
             // The flag is reset only after both directions; the early returns never set it.

@@ -35,7 +35,7 @@ namespace Brivelin.CyCore.Settings
 			// Setting control values fires change handlers that can call back into this method;
 			// the flag turns those nested calls into no-ops.
 			if (updatingDialogData)
-				return UpdateDialogDataResult.Equal;
+				return UpdateDialogDataResult.NoOperation;
 
 			updatingDialogData = true;
 
@@ -47,7 +47,7 @@ namespace Brivelin.CyCore.Settings
 				// return Equal.
 				updatingDialogData = false;
 
-				return UpdateDialogDataResult.Unchanged;
+				return UpdateDialogDataResult.DataInvalid;
 			}
 
 			UpdateDialogDataResult result;
@@ -124,7 +124,7 @@ namespace Brivelin.CyCore.Settings
 
 				// Loading controls from data reports NoUpdate; only the write-back direction
 				// reports Changed.
-				result = UpdateDialogDataResult.NoUpdate;
+				result = UpdateDialogDataResult.DialogUpdated;
 			}
 			else
 			{
@@ -196,7 +196,7 @@ namespace Brivelin.CyCore.Settings
 				settings.ShadowSamples = (int)shadowSamplesEditor.Value;
 				settings.OverrideShadowSettings = overrideShadowsCheckEditor.Checked;
 
-				result = UpdateDialogDataResult.Changed;
+				result = UpdateDialogDataResult.DataValidated;
 			}
 
 			// Runs after both directions so enabled states always follow the check boxes just

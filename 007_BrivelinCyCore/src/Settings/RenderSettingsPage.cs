@@ -101,7 +101,7 @@ namespace Brivelin.CyCore.Settings
             // may trigger another update; a nested call returns Cancel instead of recursing.
             if (this.updatingDialogData)
             {
-                return UpdateDialogDataResult.Cancel;
+                return UpdateDialogDataResult.NoOperation;
             }
             this.updatingDialogData = true;
 
@@ -111,7 +111,7 @@ namespace Brivelin.CyCore.Settings
                 // The guard flag must be cleared on every early return, or all later updates would
                 // be cancelled.
                 this.updatingDialogData = false;
-                return UpdateDialogDataResult.Error;
+                return UpdateDialogDataResult.DataInvalid;
             }
 
             UpdateDialogDataResult result;
@@ -131,7 +131,7 @@ namespace Brivelin.CyCore.Settings
                 this.imageUserDefined.Checked = properties.SizeUserDefined;
                 this.compression.Value = properties.Compression;
                 this.viewportRaytrace.Checked = properties.RaytraceView;
-                result = UpdateDialogDataResult.Updated;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -162,7 +162,7 @@ namespace Brivelin.CyCore.Settings
                 // the name without an extension gives whatever GetFileFormat returns for an empty
                 // extension.
                 properties.CurrentFileFormat = properties.GetFileFormat(Path.GetExtension(this.filenameLabel.Text));
-                result = UpdateDialogDataResult.Changed;
+                result = UpdateDialogDataResult.DataValidated;
             }
 
             // Ratio used to keep the aspect locked, e.g. 600 high by 800 wide gives 0.75; a stored

@@ -113,11 +113,11 @@ namespace Brivelin.CyCore.Settings
 			// Re-entrant calls are rejected so that a control change raised while controls are
 			// being loaded cannot write half-loaded values back into the settings.
 			if (updatingDialogData)
-				return UpdateDialogDataResult.Failed;
+				return UpdateDialogDataResult.NoOperation;
 
 			SelectionSettings settings = this.Data as SelectionSettings;
 			if (settings == null)
-				return UpdateDialogDataResult.Invalid;
+				return UpdateDialogDataResult.DataInvalid;
 
 			// This flag must be cleared on every path that sets it; an exception between here and
 			// the reset would leave the page refusing all later updates.
@@ -135,7 +135,7 @@ namespace Brivelin.CyCore.Settings
 				else
 					vc_OptionSet.CheckedIndex = 1;
 
-				result = UpdateDialogDataResult.Loaded;
+				result = UpdateDialogDataResult.DialogUpdated;
 			} else {
 				// update data settings from the controls (Save)
 				settings.SelectionColor = vc_ColorSelector.Color;
@@ -149,7 +149,7 @@ namespace Brivelin.CyCore.Settings
 				else
 					settings.FrameSelection = SelectionSettings.FrameSelectionType.HitByFrame;
 
-				result = UpdateDialogDataResult.Saved;
+				result = UpdateDialogDataResult.DataValidated;
 			}
 			this.updatingDialogData = false;
 			return result;

@@ -59,16 +59,16 @@ namespace Brivelin.CyCore.Settings
         {
             if (this.updatingDialogData)
             {
-                return UpdateDialogDataResult.Successful;
+                return UpdateDialogDataResult.NoOperation;
             }
             this.updatingDialogData = true;
             Snap3dSettings data = this.Data as Snap3dSettings;
             if (data == null)
             {
                 this.updatingDialogData = false;
-                return UpdateDialogDataResult.NotSuccessful;
+                return UpdateDialogDataResult.DataInvalid;
             }
-            UpdateDialogDataResult successful = UpdateDialogDataResult.Successful;
+            UpdateDialogDataResult successful = UpdateDialogDataResult.NoOperation;
             if (!updateDialogData)
             {
                 this.checkSnapPointsVisible.Checked = data.SnapPointsVisible;
@@ -77,7 +77,7 @@ namespace Brivelin.CyCore.Settings
                 this.colorHighlight.Color = data.SnapPointHighlightColor;
                 this.numericTransparency.Value = data.SnapPointTransparency;
                 this.checkShowMeasurements.Checked = data.ShowMeasurements;
-                successful = UpdateDialogDataResult.UpdatedFromDateModule;
+                successful = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -87,7 +87,7 @@ namespace Brivelin.CyCore.Settings
                 data.SnapPointHighlightColor = this.colorHighlight.Color;
                 data.SnapPointTransparency = this.numericTransparency.Value;
                 data.ShowMeasurements = this.checkShowMeasurements.Checked;
-                successful = UpdateDialogDataResult.UpdateSuccessful;
+                successful = UpdateDialogDataResult.DataValidated;
             }
             this.UpdateControlStates();
             this.updatingDialogData = false;

@@ -119,11 +119,11 @@ namespace Brivelin.CyCore.Settings
             // This guards against re-entry when setting control values raises change events that
             // call back into this method.
             if (updatingDialogData)
-                return UpdateDialogDataResult.Success;
+                return UpdateDialogDataResult.NoOperation;
 
             SnapSettings setting = Data as SnapSettings;
             if (setting == null)
-                return UpdateDialogDataResult.InvalidData;
+                return UpdateDialogDataResult.DataInvalid;
 
             updatingDialogData = true;
             UpdateDialogDataResult result;
@@ -136,7 +136,7 @@ namespace Brivelin.CyCore.Settings
                 this.snapHelperCheckbox.Checked = setting.SnapHelperObjects;
                 this.snapRadiusEditor.Value = setting.SnapRadius;
                 
-                result = UpdateDialogDataResult.UpdatedUI;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -147,7 +147,7 @@ namespace Brivelin.CyCore.Settings
                 // The SnapRadius setter clamps the editor value to 1..100.
                 setting.SnapRadius = (int)snapRadiusEditor.Value;
                 
-                result = UpdateDialogDataResult.UpdatedData;
+                result = UpdateDialogDataResult.DataValidated;
             }
 
             // visual feedback

@@ -101,13 +101,13 @@ namespace Brivelin.CyCore.Settings
         {
             if (updatingDialogData)
             {
-                return CyGUIBase.UpdateDialogDataResult.None;
+                return CyGUIBase.UpdateDialogDataResult.NoOperation;
             }
 
             // The flag is not set yet, so a failed type check leaves nothing to reset.
             if (!(this.Data is ToolSettings))
             {
-                return CyGUIBase.UpdateDialogDataResult.Failed;
+                return CyGUIBase.UpdateDialogDataResult.DataInvalid;
             }
 
             updatingDialogData = true;
@@ -118,11 +118,11 @@ namespace Brivelin.CyCore.Settings
             // CheckableTypeList in place, handed over in OnInitDialogPage.
             if (!updateDialogData)
             {
-                res = CyGUIBase.UpdateDialogDataResult.ValueChanged;
+                res = CyGUIBase.UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
-                res = CyGUIBase.UpdateDialogDataResult.Success;
+                res = CyGUIBase.UpdateDialogDataResult.DataValidated;
             }
 
             updatingDialogData = false;

@@ -48,12 +48,12 @@ namespace Brivelin.CyCore.Settings
 			bool updateDialogData)
 		{
 			if (updatingDialogData)
-				return UpdateDialogDataResult.Success;
+				return UpdateDialogDataResult.NoOperation;
 
 			UnitSettings data = Data as UnitSettings;
 
 			if (data == null)
-				return UpdateDialogDataResult.InvalidData;
+				return UpdateDialogDataResult.DataInvalid;
 
 			// Set before controls are touched so change events fired by them do not start a nested
 			// transfer.
@@ -95,7 +95,7 @@ namespace Brivelin.CyCore.Settings
 					// precision
 					data.Precision = fractionalComboBox.SelectedPrecision;
 
-					result = UpdateDialogDataResult.UpdatedData;
+					result = UpdateDialogDataResult.DataValidated;
 				}
 				else
 				{
@@ -115,7 +115,7 @@ namespace Brivelin.CyCore.Settings
 					this.useDecimalMarksCheckbox.Checked = (((int)data.Flags & (int)UnitFlags.DecimalMarks) == (int)UnitFlags.DecimalMarks);
 					this.fractionalComboBox.SelectedPrecision = data.Precision;
 
-					result = UpdateDialogDataResult.UpdatedUI;
+					result = UpdateDialogDataResult.DialogUpdated;
 				}
 			}
 			finally

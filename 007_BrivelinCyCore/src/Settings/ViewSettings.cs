@@ -532,14 +532,14 @@ public class ViewSettingsPage : CyUserDialogPage
 		// that re-entry from overwriting data halfway through.
 		if (updatingDialogData)
 		{
-			return UpdateDialogDataResult.UpdatedNothing;
+			return UpdateDialogDataResult.NoOperation;
 		}
 		updatingDialogData = true;
 		// The flag must be cleared on this early exit too, or every later update would be skipped.
 		if (!(base.Data is ViewSettings viewSettings))
 		{
 			updatingDialogData = false;
-			return UpdateDialogDataResult.Error;
+			return UpdateDialogDataResult.DataInvalid;
 		}
 		UpdateDialogDataResult result;
 		if (!updateDialogData)
@@ -556,7 +556,7 @@ public class ViewSettingsPage : CyUserDialogPage
 			topRightColorColorSelector.Color = viewSettings.HighColor;
 			bottomLeftColorColorSelector.Color = viewSettings.LowColor;
 			bottomRightColorColorSelector.Color = viewSettings.BottomColor;
-			result = UpdateDialogDataResult.UpdatedControls;
+			result = UpdateDialogDataResult.DialogUpdated;
 		}
 		else
 		{
@@ -570,7 +570,7 @@ public class ViewSettingsPage : CyUserDialogPage
 			viewSettings.HighColor = topRightColorColorSelector.Color;
 			viewSettings.LowColor = bottomLeftColorColorSelector.Color;
 			viewSettings.BottomColor = bottomRightColorColorSelector.Color;
-			result = UpdateDialogDataResult.UpdatedData;
+			result = UpdateDialogDataResult.DataValidated;
 		}
 		// Runs after both directions, so enabled states always follow the option set's current
 		// value.

@@ -177,7 +177,7 @@ namespace Brivelin.CyCore.Settings
 			// now add the dialog data items.                        
 			if (updatingDialogData)
 			{
-				return UpdateDialogDataResult.None;
+				return UpdateDialogDataResult.NoOperation;
 			}
 			updatingDialogData = true;
 
@@ -185,7 +185,7 @@ namespace Brivelin.CyCore.Settings
 			if (d == null)
 			{
 				updatingDialogData = false;
-				return UpdateDialogDataResult.Failed;
+				return UpdateDialogDataResult.DataInvalid;
 			}
 
             UpdateDialogDataResult res;
@@ -258,7 +258,7 @@ namespace Brivelin.CyCore.Settings
 
                 _guard = false; // unlock change
 
-                res = UpdateDialogDataResult.DataDialog;
+                res = UpdateDialogDataResult.DialogUpdated;
 			}
 			else
 			{
@@ -277,7 +277,7 @@ namespace Brivelin.CyCore.Settings
 						}
 				}
 
-                res = UpdateDialogDataResult.DialogData;
+                res = UpdateDialogDataResult.DataValidated;
 			}
             updatingDialogData = false;
             return res;

@@ -126,13 +126,13 @@ namespace Brivelin.CyCore.Settings
             // Prevents re-entry while this update is already running.
             if (updatingDialogData)
             {
-                return UpdateDialogDataResult.None;
+                return UpdateDialogDataResult.NoOperation;
             }
 
             ViewVisibleFoils data = this.Data as ViewVisibleFoils;
             if (data == null)
             {
-                return UpdateDialogDataResult.Failed;
+                return UpdateDialogDataResult.DataInvalid;
             }
 
             updatingDialogData = true;
@@ -149,7 +149,7 @@ namespace Brivelin.CyCore.Settings
                     _checkedListBoxFoils.Items.Add(data.FoilNames[i], data.FoilVisible[i]);
                 }
                 _notifyChange = false;
-                result = UpdateDialogDataResult.DataDialog;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -160,7 +160,7 @@ namespace Brivelin.CyCore.Settings
                     data.FoilVisible[i] = _checkedListBoxFoils.GetItemChecked(i);
                 }
 
-                result = UpdateDialogDataResult.DialogData;
+                result = UpdateDialogDataResult.DataValidated;
             }
 
             updatingDialogData = false;

@@ -69,7 +69,7 @@ namespace Brivelin.CyCore.Settings
             // back into this method while a transfer is running.
             if (updatingDialogData)
             {
-                return CyGUIBase.UpdateDialogDataResult.None;
+                return CyGUIBase.UpdateDialogDataResult.NoOperation;
             }
 
             updatingDialogData = true;
@@ -81,7 +81,7 @@ namespace Brivelin.CyCore.Settings
             if (settings == null)
             {
                 updatingDialogData = false;
-                return CyGUIBase.UpdateDialogDataResult.Failed;
+                return CyGUIBase.UpdateDialogDataResult.DataInvalid;
             }
 
             CyGUIBase.UpdateDialogDataResult result;
@@ -99,7 +99,7 @@ namespace Brivelin.CyCore.Settings
                 rotationSpeedEditor.Value = settings.RotationSpeed;
                 shiftSpeedupFactorEditor.Value = settings.ShiftSpeedupFactor;
 
-                result = CyGUIBase.UpdateDialogDataResult.ValueChanged;
+                result = CyGUIBase.UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -111,7 +111,7 @@ namespace Brivelin.CyCore.Settings
                 settings.RotationSpeed = rotationSpeedEditor.Value;
                 settings.ShiftSpeedupFactor = shiftSpeedupFactorEditor.Value;
 
-                result = CyGUIBase.UpdateDialogDataResult.Success;
+                result = CyGUIBase.UpdateDialogDataResult.DataValidated;
             }
 
             // Not reached if a setter throws, and every later call would then return None.

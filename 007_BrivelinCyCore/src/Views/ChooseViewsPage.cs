@@ -92,7 +92,7 @@ namespace Brivelin.CyCore.Views
             // progress.
             if (updatingDialogData)
             {
-                return UpdateDialogDataResult.Success_AlreadyInUpdate;
+                return UpdateDialogDataResult.NoOperation;
             }
 
             // Any other data type is a setup error: it asserts in debug builds and returns an
@@ -100,24 +100,24 @@ namespace Brivelin.CyCore.Views
             if (!(base.Data is ChooseViewsData))
             {
                 System.Diagnostics.Debug.Assert (false);
-                return UpdateDialogDataResult.Error_UnknownError;
+                return UpdateDialogDataResult.DataInvalid;
             }
 
             // Update the dialog data
             updatingDialogData = true;
-            UpdateDialogDataResult result = UpdateDialogDataResult.Success_Ok;
+            UpdateDialogDataResult result = UpdateDialogDataResult.NoOperation;
 
             // Nothing is copied in either direction, because the list box and the data share one
             // list; only the result code changes.
             if (updateDialogData)
             {
                 // Set the data from the dialog
-                result = UpdateDialogDataResult.DataValid_DataChanged;
+                result = UpdateDialogDataResult.DataValidated;
             }
             else
             {
                 // Set the dialog from the data
-                result = UpdateDialogDataResult.DataChanged_DataValid;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
 
             // The flag is cleared on every path that set it, because nothing between the two lines

@@ -104,12 +104,12 @@ public class View2DPropertiesPage :
     // changes can raise change events that lead back here.
     if (updatingDialogData)
     {
-      return UpdateDialogDataResult.Recursive;
+      return UpdateDialogDataResult.NoOperation;
     }
     View2DProperties      props = base.Data as View2DProperties;
     if (props == null)
     {
-      return UpdateDialogDataResult.NoData;
+      return UpdateDialogDataResult.DataInvalid;
     }
 
     updatingDialogData  = true;
@@ -157,7 +157,7 @@ public class View2DPropertiesPage :
         props.ApplyClipFillPropsGenerally
                                     = _SameAdjustments.Checked;
       }
-      retVal  = UpdateDialogDataResult.OK;
+      retVal  = UpdateDialogDataResult.DataValidated;
     }
     else
     {
@@ -196,7 +196,7 @@ public class View2DPropertiesPage :
         _filPropPrev.FillProperties = props.ClipFillProps;
         _SameAdjustments.Checked    = props.ApplyClipFillPropsGenerally;
       }
-      retVal  = UpdateDialogDataResult.DataCopied;
+      retVal  = UpdateDialogDataResult.DialogUpdated;
     }
 
     // This runs after both directions so the preset list and the free value editor are never

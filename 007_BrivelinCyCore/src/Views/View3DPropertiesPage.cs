@@ -54,12 +54,12 @@ namespace Brivelin.CyCore.Views
       // A nested call while copying is reported as Recursive and changes nothing.
       if (updatingDialogData)
       {
-        return UpdateDialogDataResult.Recursive;
+        return UpdateDialogDataResult.NoOperation;
       }
       View3DProperties      props = base.Data as View3DProperties;
       if (props == null)
       {
-        return UpdateDialogDataResult.NoData;
+        return UpdateDialogDataResult.DataInvalid;
       }
 
       updatingDialogData  = true;
@@ -70,14 +70,14 @@ namespace Brivelin.CyCore.Views
 
         props.ObjectName  = _ObjectName.Text;
 
-        retVal            = UpdateDialogDataResult.OK;
+        retVal            = UpdateDialogDataResult.DataValidated;
       }
       else
       {
         /* Update the dialog from the properties. */
         _ObjectName.Text  = props.ObjectName;
 
-        retVal            = UpdateDialogDataResult.DataCopied;
+        retVal            = UpdateDialogDataResult.DialogUpdated;
       }
       updatingDialogData  = false;
       return retVal;
