@@ -551,7 +551,7 @@ namespace Brivelin.CyCore
                 string caption = string.Format(ResourceHelper.GetString("Brivelin.CyCore.Document.UI.13"), name);
                 string text3 = string.Format(ResourceHelper.GetString("Brivelin.CyCore.Document.UI.14"), new object[] { name, exception.Message, exception.StackTrace });
                 MessageBox.Show(text3, caption, MessageBoxButtons.OK, MessageBoxIcon.Hand);
-                Brivelin.PrilaZo.Logging.Log(this, text3, LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, text3, LoggingType.Error);
             }
         }
 
@@ -577,7 +577,7 @@ namespace Brivelin.CyCore
                 string caption = string.Format(ResourceHelper.GetString("Brivelin.CyCore.Document.UI.13"), name);
                 string text3 = string.Format(ResourceHelper.GetString("Brivelin.CyCore.Document.UI.14"), new object[] { name, exception.Message, exception.StackTrace });
                 DialogResult result = MessageBox.Show(text3, caption, MessageBoxButtons.OK, MessageBoxIcon.Hand);
-                Brivelin.PrilaZo.Logging.Log(this, text3, LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, text3, LoggingType.Error);
             }
         }
 
@@ -683,7 +683,7 @@ namespace Brivelin.CyCore
             }
             catch (System.Exception exception)
             {
-                Brivelin.PrilaZo.Logging.Log(this, exception.Message, LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, exception.Message, LoggingType.Error);
             }
             finally
             {
@@ -790,7 +790,7 @@ namespace Brivelin.CyCore
                 string caption = string.Format(ResourceHelper.GetString("Brivelin.CyCore.Document.UI.13"), name);
                 string text3 = string.Format(ResourceHelper.GetString("Brivelin.CyCore.Document.UI.14"), new object[] { name, exception.Message, exception.StackTrace });
                 DialogResult result = MessageBox.Show(text3, caption, MessageBoxButtons.OK, MessageBoxIcon.Hand);
-                Brivelin.PrilaZo.Logging.Log(this, text3, LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, text3, LoggingType.Error);
             }
         }
 
@@ -2354,7 +2354,7 @@ namespace Brivelin.CyCore
             }
             catch (System.Exception exception)
             {
-                Brivelin.PrilaZo.Logging.Log(this, exception.StackTrace, LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, exception.StackTrace, LoggingType.Error);
             }
         }
 
@@ -3579,7 +3579,7 @@ namespace Brivelin.CyCore
                 }
                 catch (System.Exception exception)
                 {
-                    Brivelin.PrilaZo.Logging.Log(this, exception.StackTrace, LoggingType.ERROR);
+                    Brivelin.PrilaZo.Logging.Log(this, exception.StackTrace, LoggingType.Error);
                 }
                 // A removed object is no longer on any foil, so the loop above never reaches it;
                 // it is told directly about its own removal.
@@ -3698,7 +3698,7 @@ namespace Brivelin.CyCore
                     }
                     catch (System.NotSupportedException exception)
                     {
-                        Brivelin.PrilaZo.Logging.Log(null, ResourceHelper.GetString("Brivelin.CygnutilException"), exception.Message, LoggingType.ERROR);
+                        Brivelin.PrilaZo.Logging.Log(null, ResourceHelper.GetString("Brivelin.CygnutilException"), exception.Message, LoggingType.Error);
                         return;
                     }
                     finally
@@ -3725,7 +3725,7 @@ namespace Brivelin.CyCore
                 }
                 catch (System.NotSupportedException exception2)
                 {
-                    Brivelin.PrilaZo.Logging.Log(null, ResourceHelper.GetString("Brivelin.CygnutilException"), exception2.Message, LoggingType.ERROR);
+                    Brivelin.PrilaZo.Logging.Log(null, ResourceHelper.GetString("Brivelin.CygnutilException"), exception2.Message, LoggingType.Error);
                 }
                 finally
                 {
@@ -3752,7 +3752,7 @@ namespace Brivelin.CyCore
                 BFoil foil = baseObject as BFoil;
                 if (foil == null)
                 {
-                    Brivelin.PrilaZo.Logging.Log(this, "Both baseObject and its Foil are NULL.", LoggingType.WARNING);
+                    Brivelin.PrilaZo.Logging.Log(this, "Both baseObject and its Foil are NULL.", LoggingType.Warning);
                 }
                 else
                 {

@@ -92,7 +92,7 @@ namespace Brivelin.CyCore
 			this.levelEditor.MinValue = -10000d;
 			this.levelEditor.Name = A.UA.L(9267);
 			this.levelEditor.Value = 1d;
-			this.levelEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.PositiveNumber;
+			this.levelEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			componentResourceManager.ApplyResources(this.nameLabel, A.UA.L(9284));
 			this.nameLabel.Name = A.UA.L(9284);
 			componentResourceManager.ApplyResources(this.nameEditor, A.UA.L(7839));

@@ -116,7 +116,7 @@ namespace Brivelin.CyCore
 			this.levelEditor.MinValue = -10000;
 			this.levelEditor.Name = L1cr.L(28806);
 			this.levelEditor.Value = 1;
-			this.levelEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Normal;
+			this.levelEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			// 
 			// label2
 			// 

@@ -156,7 +156,7 @@ namespace Brivelin.CyCore
 			this.yEditor.MinValue = -100000;
 			this.yEditor.Name = L1cr.L(34123);
 			this.yEditor.Value = 1;
-            this.yEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Normal;
+            this.yEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			// 
 			// xEditor
 			// 
@@ -168,7 +168,7 @@ namespace Brivelin.CyCore
 			this.xEditor.MinValue = -100000;
 			this.xEditor.Name = L1cr.L(34137);
 			this.xEditor.Value = 1;
-            this.xEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Normal;
+            this.xEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			// 
 			// label2
 			// 

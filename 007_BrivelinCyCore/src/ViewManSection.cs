@@ -362,7 +362,7 @@ namespace Brivelin.CyCore
 				}
 				catch (SerializationException se)
 				{
-					Brivelin.PrilaZo.Logging.Log (this, "applyClipFillPropsGenerally", se.Message, LoggingType.WARNING);
+					Brivelin.PrilaZo.Logging.Log (this, "applyClipFillPropsGenerally", se.Message, LoggingType.Warning);
 				}
 			}
 

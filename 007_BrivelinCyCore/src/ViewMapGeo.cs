@@ -1599,7 +1599,7 @@ namespace Brivelin.CyCore
                     // Errors are logged rather than shown. The views are still updated and focused
                     // afterwards.
                     Logging.Log(this, A.UA.L(13451),
-						ex.Message, LoggingType.RuntimeError);
+						ex.Message, LoggingType.Error);
 				}
 				if (ignoreLastCmd)
                     return;

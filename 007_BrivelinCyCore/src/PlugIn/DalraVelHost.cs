@@ -102,7 +102,7 @@ namespace Brivelin.CyCore.PlugIn
 				{
 					// An expired license is logged only when logging is enabled; any other
 					// exception is always logged, together with the plug-in's string form.
-					if ( GlobalConfig.LoggingLevel != LoggingLevelType.None )
+					if ( GlobalConfig.LoggingLevel != LoggingLevelType.Release )
 					{
 						Logging.Log( this , "InitializePlugIns()" , exc.Message , LoggingType.Error );
 					}
@@ -139,7 +139,7 @@ namespace Brivelin.CyCore.PlugIn
 				{
 					// A FileLoadException from Dispose is logged only when logging is enabled;
 					// other exceptions are always logged.
-					if ( GlobalConfig.LoggingLevel != LoggingLevelType.None )
+					if ( GlobalConfig.LoggingLevel != LoggingLevelType.Release )
 					{
 						Logging.Log( this , "FinalizePlugIns()" , exc.Message , LoggingType.Error );
 					}

@@ -68,7 +68,7 @@ namespace Brivelin.CyCore.PlugIn
                     }
                     catch (LicenseExpiredException ex)
                     {
-                        if (GlobalConfig.LoggingLevel != LoggingLevelType.None)
+                        if (GlobalConfig.LoggingLevel != LoggingLevelType.Release)
                         {
                             Logging.Log(this, "Plug-in Load", ex.Message, LoggingType.Error);
                         }
@@ -83,7 +83,7 @@ namespace Brivelin.CyCore.PlugIn
                         // whether this is an expired license or a real load failure.
                         if (ex.InnerException is LicenseExpiredException)
                         {
-                            if (GlobalConfig.LoggingLevel != LoggingLevelType.None)
+                            if (GlobalConfig.LoggingLevel != LoggingLevelType.Release)
                             {
                                 Logging.Log(this, "Plug-in Load", ex.InnerException.Message, LoggingType.Error);
                             }

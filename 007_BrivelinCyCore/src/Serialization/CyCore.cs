@@ -185,7 +185,7 @@ namespace Brivelin.CyCore.Serialization
       }
       catch ( CancelException cancelException )
       {
-        Logging.Log( this , A.UA.L(29043) , cancelException , LoggingType.Info);
+        Logging.Log( this , A.UA.L(29043) , cancelException , LoggingType.Information);
         bugStack.ProcessAborted = (true);
         return false;
       }

@@ -685,7 +685,7 @@ namespace Brivelin.CyCore.Serialization
 			}
 			catch (SerializationException se)
 			{
-				if (GlobalConfig.LoggingLevel == LoggingLevelType.all)
+				if (GlobalConfig.LoggingLevel == LoggingLevelType.Verbose)
 				{
 					Logging.Log(this, "CygDocLoader::ReadBFoilChunk", se, LoggingType.Error);
 				}
@@ -755,7 +755,7 @@ namespace Brivelin.CyCore.Serialization
 			}
 			catch (SerializationException se)
 			{
-				if (GlobalConfig.LoggingLevel == LoggingLevelType.all)
+				if (GlobalConfig.LoggingLevel == LoggingLevelType.Verbose)
 				{
 					Logging.Log(this, String.Format(@"Failed to deserialize baseobject '{0}'", typeString), se, LoggingType.Error);
 				}

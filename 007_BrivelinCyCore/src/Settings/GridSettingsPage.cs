@@ -249,7 +249,7 @@ namespace Brivelin.CyCore.Settings
             this.m_gridNumeric.MaxValue = 200;
             this.m_gridNumeric.Name = "m_gridNumeric";
             this.m_gridNumeric.Value = 0.5;
-            this.m_gridNumeric.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Distance;
+            this.m_gridNumeric.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             this.m_gridNumeric.ValueChanged += new System.EventHandler(this.CheckedChanged);
             // 
             // m_gridOption

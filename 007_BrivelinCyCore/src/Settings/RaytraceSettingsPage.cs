@@ -340,7 +340,7 @@ namespace Brivelin.CyCore.Settings
 			environmentIntensityEditor.MinValue = 0.01;
 			environmentIntensityEditor.Name = A.UA.L(44928);
 			environmentIntensityEditor.Value = 5.0;
-			environmentIntensityEditor.ValueType = NumericValueType.Double;
+			environmentIntensityEditor.ValueType = NumericValueType.Common;
 
 			resources.ApplyResources(environmentLightingCheckBox, A.UA.L(44991));
 			environmentLightingCheckBox.Name = A.UA.L(44991);
@@ -366,7 +366,7 @@ namespace Brivelin.CyCore.Settings
 			occlusionIntensityEditor.MinValue = 0.01;
 			occlusionIntensityEditor.Name = A.UA.L(45199);
 			occlusionIntensityEditor.Value = 5.0;
-			occlusionIntensityEditor.ValueType = NumericValueType.Double;
+			occlusionIntensityEditor.ValueType = NumericValueType.Common;
 
 			resources.ApplyResources(ambientOcclusionCheckBox, A.UA.L(45256));
 			ambientOcclusionCheckBox.Name = A.UA.L(45256);

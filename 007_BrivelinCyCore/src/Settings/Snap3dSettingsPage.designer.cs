@@ -232,7 +232,7 @@ namespace Brivelin.CyCore.Settings
             this.numericTransparency.Size = (Size)manager.GetObject("numericTransparency.Size");
             this.numericTransparency.TabIndex = (int)manager.GetObject("numericTransparency.TabIndex");
             this.numericTransparency.Value = 1d;
-            this.numericTransparency.ValueType = NumericValueType.Percent;
+            this.numericTransparency.ValueType = NumericValueType.Percentage;
             this.numericTransparency.Visible = (bool)manager.GetObject("numericTransparency.Visible");
 
             this.numericRadius.AccessibleDescription = manager.GetString("numericRadius.AccessibleDescription");

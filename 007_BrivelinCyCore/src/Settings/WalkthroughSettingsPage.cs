@@ -228,7 +228,7 @@ namespace Brivelin.CyCore.Settings
             this.eyeHeightEditor.MinValue = 0.05;
             this.eyeHeightEditor.Name = "eyeHeightEditor";
             this.eyeHeightEditor.Value = 1.7;
-            this.eyeHeightEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Meter;
+            this.eyeHeightEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // label12
             // 
@@ -244,7 +244,7 @@ namespace Brivelin.CyCore.Settings
             this.shiftSpeedupFactorEditor.MinValue = 0.1;
             this.shiftSpeedupFactorEditor.Name = "shiftSpeedupFactorEditor";
             this.shiftSpeedupFactorEditor.Value = 1;
-            this.shiftSpeedupFactorEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Count;
+            this.shiftSpeedupFactorEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             // 
             // label11
             // 
@@ -260,7 +260,7 @@ namespace Brivelin.CyCore.Settings
             this.rotationSensitivityEditor.MinValue = 0.1;
             this.rotationSensitivityEditor.Name = "rotationSensitivityEditor";
             this.rotationSensitivityEditor.Value = 1;
-            this.rotationSensitivityEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Count;
+            this.rotationSensitivityEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             // 
             // label10
             // 
@@ -282,7 +282,7 @@ namespace Brivelin.CyCore.Settings
             this.rotationSpeedEditor.MinValue = 0.05;
             this.rotationSpeedEditor.Name = "rotationSpeedEditor";
             this.rotationSpeedEditor.Value = 0.75;
-            this.rotationSpeedEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Degree60th;
+            this.rotationSpeedEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Angle;
             // 
             // label9
             // 
@@ -299,7 +299,7 @@ namespace Brivelin.CyCore.Settings
             this.elevationPerPixelEditor.MinValue = 0.05;
             this.elevationPerPixelEditor.Name = "elevationPerPixelEditor";
             this.elevationPerPixelEditor.Value = 0.1;
-            this.elevationPerPixelEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Meter;
+            this.elevationPerPixelEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // label8
             // 
@@ -321,7 +321,7 @@ namespace Brivelin.CyCore.Settings
             this.movementSpeedEditor.MinValue = 0.05;
             this.movementSpeedEditor.Name = "movementSpeedEditor";
             this.movementSpeedEditor.Value = 2.5;
-            this.movementSpeedEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Meter;
+            this.movementSpeedEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // label3
             // 

@@ -122,7 +122,7 @@ namespace Brivelin.CyCore.Views
 			this.angleEditor.MinValue = -1000;
 			this.angleEditor.Name = "angleEditor";
 			this.angleEditor.Value = 1;
-			this.angleEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Float;
+			this.angleEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			this.angleEditor.ValueChanged += new System.EventHandler(this._slotSlopeValueChanged);
 			// 
 			// slopeLabel
@@ -139,7 +139,7 @@ namespace Brivelin.CyCore.Views
 			this.slopeEditor.MinValue = -1000;
 			this.slopeEditor.Name = "slopeEditor";
 			this.slopeEditor.Value = 1;
-			this.slopeEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Float;
+			this.slopeEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			this.slopeEditor.ValueChanged += new System.EventHandler(this._slotViewAngleValueChanged);
 			// 
 			// PerspectiveDialog

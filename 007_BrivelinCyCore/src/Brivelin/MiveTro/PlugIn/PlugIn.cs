@@ -131,7 +131,7 @@ namespace Brivelin.CyCore.PlugIn
             this.Initialize( thrower );
 
             if( doLog )
-                Logging.Log( null, this.Message, LoggingType.error );
+                Logging.Log( null, this.Message, LoggingType.Error );
         }
     }
 
