@@ -1342,9 +1342,9 @@ namespace Brivelin.CyCore
 					if(s_activeDocument != activeView.Document)
 					{
 						s_activeDocument = activeView.Document;
-						docManager.OnDocumentActivated(new DocumentEventArgs(s_activeDocument));
+						docManager.FireActiveDocumentChanged(new DocumentEventArgs(s_activeDocument));
 					}
-					docManager.OnViewActivated(new ViewEventArgs(activeView));
+					docManager.FireActiveViewChanged(new ViewEventArgs(activeView));
 				}
 			}
 		}
@@ -1395,7 +1395,7 @@ namespace Brivelin.CyCore
 				// is this the last view displaying document
 				if(view.Document.VisibleViewCount == 1)
 				{
-					if(DocumentManager.QuerySaveDocument(MDIWindow, view.Document) == DialogResult.Cancel)
+					if(DocumentManager.CheckDocSave(MDIWindow, view.Document) == DialogResult.Cancel)
 					{
 						eventArgs.Cancel = true;
 						return;
@@ -1404,7 +1404,7 @@ namespace Brivelin.CyCore
 				ViewCancelEventArgs viewEventArgs = new ViewCancelEventArgs(view);
 				// Listeners of the closing event can still veto the close after the user has
 				// agreed.
-				docManager.OnViewClosing(viewEventArgs);
+				docManager.FireViewClosing(viewEventArgs);
 				if(viewEventArgs.Cancel)
 				{
 					eventArgs.Cancel = true;
@@ -1425,7 +1425,7 @@ namespace Brivelin.CyCore
 				// The view is removed before the count check, so a count of zero means this was
 				// the last visible view.
 				view.Document.RemoveView(view);
-				docManager.OnViewClosed(new ViewEventArgs(view));
+				docManager.FireViewClosed(new ViewEventArgs(view));
 				// if this was the last view, make sure to
 				// delete the document, active references are destroyed as well
 				if(view.Document.VisibleViewCount == 0)
@@ -1433,7 +1433,7 @@ namespace Brivelin.CyCore
 					// The cached active document is cleared before the document is destroyed so
 					// ActiveDocument cannot return it.
 					s_activeDocument = null;
-					docManager.DestroyDocument(view.Document);
+					docManager.FromClosingDocument(view.Document);
 				}
 			}
 		}
@@ -1448,7 +1448,7 @@ namespace Brivelin.CyCore
 			{
 				// Each document is queried in list order; the first cancel stops the loop and the
 				// remaining documents are not asked.
-				if(DocumentManager.QuerySaveDocument(MDIWindow, doc) == DialogResult.Cancel)
+				if(DocumentManager.CheckDocSave(MDIWindow, doc) == DialogResult.Cancel)
 				{
 					eventArgs.Cancel = true;
 					return;

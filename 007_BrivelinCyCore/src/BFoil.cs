@@ -580,7 +580,7 @@ namespace Brivelin.CyCore
                 // The document is notified before the object's own finalize step and before it is
                 // viewed, so listeners see it before it is drawn.
                 BaseObjectEventArgs args = new BaseObjectEventArgs(baseObject, BaseObjectEventDescription.ObjectDocInserted, objectDocument);
-                objectDocument.OnInserted(args);
+                objectDocument.OnDocumentBaseObjectModified(args);
 
                 baseObject.FinalizeInsert();
 
@@ -692,7 +692,7 @@ namespace Brivelin.CyCore
                     BaseObjectEventArgs args = new BaseObjectEventArgs(baseObject, BaseObjectEventDescription.ObjectDocRemoved, objectDocument);
                     // The object has already left the view and the foil when listeners hear of the
                     // removal.
-                    objectDocument.OnRemoved(args);
+                    objectDocument.OnDocumentBaseObjectModified(args);
 
                     // call virtual function on the foil.
                     baseObject.FinalizeRemove(this);                    
@@ -831,7 +831,7 @@ namespace Brivelin.CyCore
                     }
 
                     // update object
-                    baseObject.OnGeometryModified(modArgs);
+                    baseObject.RaiseBaseObjectModified(modArgs);
                     // The geometry notice comes first, then the object's own update, then its
                     // finalize step. Only after these is it viewed again with its new geometry.
                     baseObject.UpdateModified(modArgs);
@@ -858,7 +858,7 @@ namespace Brivelin.CyCore
                     }
 
                     // The second notice tells listeners that the object is back in the views.
-                    baseObject.OnGeometryModified(updateArgs);
+                    baseObject.RaiseBaseObjectModified(updateArgs);
                 }
             }
 
@@ -969,7 +969,7 @@ namespace Brivelin.CyCore
                                                                 resizeData);
 
                     // update object
-                    baseObject.OnGeometryModified(modArgs);
+                    baseObject.RaiseBaseObjectModified(modArgs);
                     // When no resize data was found, the object receives null as the event data.
                     baseObject.UpdateModified(modArgs);
                     baseObject.FinalizeResize();
@@ -983,7 +983,7 @@ namespace Brivelin.CyCore
                                                                 BaseObjectEventDescription.ObjectFinalizedResize,
                                                                 resizeData);
 
-                    baseObject.OnGeometryModified(updateArgs);
+                    baseObject.RaiseBaseObjectModified(updateArgs);
                 }
             }
 
@@ -1096,7 +1096,7 @@ namespace Brivelin.CyCore
                                                                 new IntegerObject(count));
 
                             // update object
-                            o.OnModified(modArgs);
+                            o.RaiseBaseObjectModified(modArgs);
                             // The object is told of the change before it is put back in the views,
                             // and told again after, with the finalized-update notice.
                             o.UpdateModified(modArgs);

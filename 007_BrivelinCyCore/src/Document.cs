@@ -2127,7 +2127,7 @@ namespace Brivelin.CyCore
                     int num = this.selectedObjects.Add(insertingObject);
                 }
                 BaseObjectEventArgs args2 = new BaseObjectEventArgs(insertingObject, BaseObjectEventDescription.ObjectChanged, null);
-                insertingObject.OnBaseObjectModified(args2);
+                insertingObject.RaiseBaseObjectModified(args2);
                 BaseObjectEventArgs args3 = new BaseObjectEventArgs(insertingObject, BaseObjectEventDescription.ObjectUndoInserted, removingObject, true);
                 insertingObject.UpdateModified(args3);
                 insertingObject.FinalizeInsert();
@@ -2951,7 +2951,7 @@ namespace Brivelin.CyCore
                 }
                 BaseObjectEventDroppedMaterial material2 = new BaseObjectEventDroppedMaterial(args.dropPoint, oldMaterial, newMaterial, null, null, args.oldTextureTransform, args.newTextureTransform, true);
                 BaseObjectEventArgs args2 = new BaseObjectEventArgs(theObject, BaseObjectEventDescription.ObjectMaterialDropped, material2);
-                theObject.OnBaseObjectModified(args2);
+                theObject.RaiseBaseObjectModified(args2);
                 theObject.UpdateModified(args2);
                 this.ViewManInsert(theObject, false);
                 if (createUndoEntry)
@@ -3023,7 +3023,7 @@ namespace Brivelin.CyCore
                         material2 = new BaseObjectEventDroppedMaterial(materialData.dropPoint, material, material, null, null, materialData.newTextureTransform, materialData.oldTextureTransform, true);
                     }
                     BaseObjectEventArgs args2 = new BaseObjectEventArgs(obj, BaseObjectEventDescription.ObjectUndoMaterialDropped, material2);
-                    obj.OnBaseObjectModified(args2);
+                    obj.RaiseBaseObjectModified(args2);
                     obj.UpdateModified(args2);
                     this.ViewManInsert(obj, false);
                 }
@@ -3061,7 +3061,7 @@ namespace Brivelin.CyCore
                 }
                 BaseObjectEventDroppedMaterial material2 = new BaseObjectEventDroppedMaterial(args.dropPoint, theMaterial, null, null, null, args.oldTextureTransform, args.newTextureTransform, false);
                 BaseObjectEventArgs args2 = new BaseObjectEventArgs(theObject, BaseObjectEventDescription.ObjectMaterialDropped, material2);
-                theObject.OnBaseObjectModified(args2);
+                theObject.RaiseBaseObjectModified(args2);
                 theObject.UpdateModified(args2);
                 this.ViewManInsert(theObject, false);
                 if (createUndoEntry)
@@ -3126,7 +3126,7 @@ namespace Brivelin.CyCore
                             material2 = new BaseObjectEventDroppedMaterial(materialData.dropPoint, material, null, null, null, materialData.newTextureTransform, materialData.oldTextureTransform, false);
                         }
                         BaseObjectEventArgs args2 = new BaseObjectEventArgs(obj, BaseObjectEventDescription.ObjectUndoMaterialDropped, material2);
-                        obj.OnBaseObjectModified(args2);
+                        obj.RaiseBaseObjectModified(args2);
                         obj.UpdateModified(args2);
                     }
                 }

@@ -705,7 +705,7 @@ public class DocumentManager : IDocumentManager {
 
 			// The modified flag is cleared before the views are closed, so closing the last view
 			// does not prompt to save again.
-			doc.ResetModified (false);
+			doc.SetModifiedFlag (false);
 
 			// we have to close the forms first!
 			IView[] vArray = new IView[doc.Views.Count];
@@ -1054,7 +1054,7 @@ public class DocumentManager : IDocumentManager {
 			}
 			else if (res == DialogResult.No) {
 				// Choosing No clears the modified flag so later checks don't prompt again.
-				doc.ResetModified (false);
+				doc.SetModifiedFlag (false);
 			}
 		}
 
@@ -1346,7 +1346,7 @@ public class DocumentManager : IDocumentManager {
 		// The modified flag is reset and DocumentWritten raised only after a successful write,
 		// independent of how success was set.
 		if (result) {
-			doc.ResetModified (false);
+			doc.SetModifiedFlag (false);
 
 			DocumentEventArgs de = new DocumentEventArgs (doc);
 			FireDocumentWritten (de);

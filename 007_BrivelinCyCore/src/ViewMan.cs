@@ -284,7 +284,7 @@ namespace Brivelin.CyCore
                 Enable(true);
             DocumentManager dmg = Application.DocManager as DocumentManager;
             if (dmg != null)
-                dmg.OnViewVisibilityChanged(new ViewEventArgs(Application.ActiveView));
+                dmg.FireViewVisibilityChanged(new ViewEventArgs(Application.ActiveView));
         }
         /// <summary>
         /// Determines whether an object is visible, or not.

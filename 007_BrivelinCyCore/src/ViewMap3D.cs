@@ -389,7 +389,7 @@ namespace Brivelin.CyCore
 								TransformEventArgs eventArgs = new TransformEventArgs( TransformEventArgs.eTransformtype.translation_global, View, Util.AxisType.XY, true, null, View.Document.SelectedObjects );
 								// A true return from OnBeginTransform stops the drag before any
 								// tool is pushed. draggedObject stays set until mouse-up.
-								if ( !View.Document.OnBeginTransform( eventArgs ) )
+								if ( !View.Document.OnCallTransformTool( eventArgs ) )
 								{
 									Tool transformTool = null;
 									// A single movable object may supply its own move tool.

@@ -997,7 +997,7 @@ namespace Brivelin.CyCore
             // menu.
             CompleteContextMenuEventArgs evtArgs = new CompleteContextMenuEventArgs(
                 CompleteContextMenuEventArgs.ContextMenuType.init);
-            view.Document.onCompleteContextMenu(evtArgs);
+            view.Document.OnShowContextMenu(evtArgs);
 
             // Object entries appear only with a selection. One object gets the full set, and
             // several objects get only the default task.
@@ -1057,7 +1057,7 @@ namespace Brivelin.CyCore
 
             evtArgs = new CompleteContextMenuEventArgs(
                     CompleteContextMenuEventArgs.ContextMenuType.createItem);
-            view.Document.onCompleteContextMenu(evtArgs);
+            view.Document.OnShowContextMenu(evtArgs);
             // Tasks added by createItem handlers are placed behind the item from text 12299, and
             // only if there is at least one task.
             if (evtArgs.CustomTaskList.Count > 0)
@@ -1229,9 +1229,9 @@ namespace Brivelin.CyCore
                     // not Equals to the current one. Setting null while a foil is active also
                     // notifies.
                     if (activeFoil == null)
-                        docManager.OnFoilChanged(new FoilEventArgs (value));
+                        docManager.FireActiveFoilChanged(new FoilEventArgs (value));
                     else if (!activeFoil.Equals(value))
-                        docManager.OnFoilChanged(new FoilEventArgs (value));
+                        docManager.FireActiveFoilChanged(new FoilEventArgs (value));
                 }
                 // This assignment runs even without a document manager, so the property always
                 // takes the value.

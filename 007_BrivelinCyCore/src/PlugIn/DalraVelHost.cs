@@ -520,7 +520,7 @@ namespace Brivelin.CyCore.PlugIn
 			{
 				// A value of another type is passed on as null. Exceptions are logged and not
 				// rethrown, so the caller gets no sign of failure.
-				DocumentManager.ProjectStarts.Add( projectStartCat as ProjectStartCategorie );
+				DocumentManager.projCreationCategories.Add( projectStartCat as ProjectStartCategorie );
 			}
 			catch ( Exception exc )
 			{

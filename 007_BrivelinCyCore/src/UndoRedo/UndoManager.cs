@@ -261,7 +261,7 @@ namespace Brivelin.CyCore.UndoRedo
 			Application.AddToUndoListBox (m_currEntry.Description);
 			m_currEntry = null;
 			if (m_doc != null)
-				m_doc.SetDirtyFlag (true);
+				m_doc.SetModifiedFlag (true);
 		}
 		public bool AddOneEntry (UndoType type, BaseObject obj)
 		{
@@ -394,7 +394,7 @@ namespace Brivelin.CyCore.UndoRedo
 				// refresh undo entries with the affected objects
 				RedoClearRedoEntriesFor (m_undoStack, objsUpdate);
 				if (m_doc != null)
-					m_doc.SetDirtyFlag (true);
+					m_doc.SetModifiedFlag (true);
 				// Marks the state so that the next new edit clears the redo history.
 				m_bFirstEntryDone = true;
 			}
@@ -490,7 +490,7 @@ namespace Brivelin.CyCore.UndoRedo
 				// refresh undo entries with the affected objects
 				RedoClearRedoEntriesFor (m_undoStack, objsUpdate);
 				if (m_doc != null)
-					m_doc.SetDirtyFlag (true);
+					m_doc.SetModifiedFlag (true);
 			}
 		}
 		// does stack contain undo-steps?
