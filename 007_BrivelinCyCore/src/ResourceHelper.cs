@@ -54,6 +54,22 @@ namespace Brivelin.CyCore
 			catch (MissingManifestResourceException) { return name; }
 		}
 		
+		/// <summary>
+		/// Reads the string whose name the id table gives for id.
+		/// </summary>
+		public static string GetString(int id)
+		{
+			return GetString(L1cr.L(id));
+		}
+
+		/// <summary>
+		/// Loads the image whose name the id table gives for id.
+		/// </summary>
+		public static Bitmap LoadBitmap(int id)
+		{
+			return LoadBitmap(L1cr.L(id));
+		}
+
 		public static Guid GetGuid(string guidName)
 		{
 			// Throws if the entry is missing or is not in a valid Guid format.

@@ -229,12 +229,12 @@ public class ViewSettings : BaseProperties, ICyDialogPageProvider, ICyDialogDefa
 	{
 		DisplayMode = viewMap.DisplayMode;
 		BackgroundMode = viewMap.BackgroundMode;
-		viewMap.BackgroundColor.CopyValuesTo(ref backgroundColor);
+		viewMap.BackgroundColor.CopyValuesTo(backgroundColor);
 		BackgroundImage = viewMap.BackgroundImageFileName;
-		viewMap.BackgroundTopColor.CopyValuesTo(ref topColor);
-		viewMap.BackgroundHighColor.CopyValuesTo(ref highColor);
-		viewMap.BackgroundLowColor.CopyValuesTo(ref lowColor);
-		viewMap.BackgroundBottomColor.CopyValuesTo(ref bottomColor);
+		viewMap.BackgroundTopColor.CopyValuesTo(topColor);
+		viewMap.BackgroundHighColor.CopyValuesTo(highColor);
+		viewMap.BackgroundLowColor.CopyValuesTo(lowColor);
+		viewMap.BackgroundBottomColor.CopyValuesTo(bottomColor);
 	}
 
 	internal static string GetAbsoluteFilePath(string file)
@@ -369,42 +369,42 @@ public class ViewSettings : BaseProperties, ICyDialogPageProvider, ICyDialogDefa
 		}
 		// Options are created when missing; only the PersistChanges result tells whether saving
 		// worked.
-		CyConfigOption cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_DisplayMode", createIfMissing: true];
+		CyConfigOption cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_DisplayMode", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = displayMode;
 		}
-		cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_BackgroundMode", createIfMissing: true];
+		cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_BackgroundMode", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = backgroundMode;
 		}
-		cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_BackgroundColor", createIfMissing: true];
+		cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_BackgroundColor", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = backgroundColor;
 		}
-		cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_BackgroundImage", createIfMissing: true];
+		cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_BackgroundImage", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = backgroundImage;
 		}
-		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_TopColor", createIfMissing: true];
+		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_TopColor", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = topColor;
 		}
-		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_HighColor", createIfMissing: true];
+		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_HighColor", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = highColor;
 		}
-		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_LowColor", createIfMissing: true];
+		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_LowColor", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = lowColor;
 		}
-		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_BottomColor", createIfMissing: true];
+		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_BottomColor", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = bottomColor;
