@@ -6,6 +6,7 @@ namespace Brivelin.CyAEC.Elements
   using System.Windows.Forms;
 
   using Brivelin.CyCore;
+  using ResourceHelper = Brivelin.CyAEC.ResourceHelper;
   using Brivelin.CyGUI.Base;
   using Brivelin.CyGUI.Drawing;
   using Brivelin.CyMath;
@@ -14,7 +15,6 @@ namespace Brivelin.CyAEC.Elements
   using Brivelin.CyMath.Geo3D;
   using Brivelin.CySolid;
   using Brivelin.MeltaBex.Public;
-  using Brivelin.MeltaBex.Util;
   using Brivelin.CyAEC.Elements.Support;
   using Brivelin.CyAEC.Materials;
   using Brivelin.PrilaZo.Attributes;

@@ -15,13 +15,10 @@ using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyNcStruct;
-using Brivelin.CyNcStruct.Meta;
-using Brivelin.CyNcStruct.Rendering;
-using Brivelin.CyNcStruct.Proxy;
 
-using Brivelin.CaltaRa.Model.BTerrain;
+using static Brivelin.CyAEC.Model.BTerrain;
 
-namespace Brivelin.CaltaRa.Elements.Terrain {
+namespace Brivelin.CyAEC.Elements.Terrain {
 	#region TerrainFormHeightLine
 	/// <summary>
 	/// Terrain shaper that turns a polyline of height points into a smoothed curve; its settings
