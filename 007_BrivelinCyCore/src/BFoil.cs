@@ -590,7 +590,7 @@ namespace Brivelin.CyCore
                     // add the object to transaction
                     if (objectDocument.DocUndoManager.CurrentEntry != null)
                     {
-                        objectDocument.DocUndoManager.AddElement(baseObject as IUndoable);
+                        objectDocument.DocUndoManager.AddElement(baseObject);
                     }
                 }
 
@@ -644,7 +644,7 @@ namespace Brivelin.CyCore
                                         // The object is recorded for undo before InitializeRemove
                                         // changes it, so the entry holds its state from before the
                                         // removal.
-                                        objectDocument.DocUndoManager.AddElement(o as IUndoable);
+                                        objectDocument.DocUndoManager.AddElement(o);
                                     }
                                 }
 
@@ -742,7 +742,7 @@ namespace Brivelin.CyCore
                                         // A return of false from AddElement is not acted on; the
                                         // transform goes ahead without an undo record for that
                                         // object.
-                                        bool ret = objectDocument.DocUndoManager.AddElement(o as IUndoable);
+                                        bool ret = objectDocument.DocUndoManager.AddElement(o);
                                     }
                                 }
 
@@ -901,7 +901,7 @@ namespace Brivelin.CyCore
                                 {
                                     // A false return is ignored here too; the resize goes on
                                     // without an undo record for that object.
-                                    bool ret = objectDocument.DocUndoManager.AddElement(o as IUndoable);
+                                    bool ret = objectDocument.DocUndoManager.AddElement(o);
                                 }
                             }
 
@@ -1039,7 +1039,7 @@ namespace Brivelin.CyCore
                             {
                                 // Objects are recorded before the caller changes them, so undo
                                 // restores their state from before the update.
-                                objectDocument.DocUndoManager.AddElement(o as IUndoable);
+                                objectDocument.DocUndoManager.AddElement(o);
                             }
 
                             // update object views

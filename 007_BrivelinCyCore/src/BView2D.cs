@@ -57,13 +57,13 @@ namespace Brivelin.CyCore
 			Type pType = typeof(Brivelin.CyCore.BView2D);
 			foreach (object o in propsList)
 			{
-				BaseProperties prop = o as Brivelin.Plugin.BaseProperties;
+				BaseProperties prop = o as Brivelin.CyCore.BaseProperties;
 				if (prop != null)
 				{
 					if (prop.BaseObjectType == pType)
 					{
 						if (prop.BaseObjectSubType == 0)
-							objectProps.Add(prop.Clone() as Brivelin.Plugin.BaseProperties);
+							objectProps.Add(prop.Clone() as Brivelin.CyCore.BaseProperties);
 					}
 				}
 			}
@@ -351,11 +351,11 @@ namespace Brivelin.CyCore
 				case TypeNameCase.Standard:
 					// These resource keys must exist. Any other case falls back to the base
 					// naming.
-					return Brivelin.CyCore.Resources.ResourceHelper.GetString("BView2D.TypeName");
+					return Brivelin.CyCore.ResourceHelper.GetString("BView2D.TypeName");
 				case TypeNameCase.Singular:
-					return Brivelin.CyCore.Resources.ResourceHelper.GetString("BView2D.TypeNameSingle");
+					return Brivelin.CyCore.ResourceHelper.GetString("BView2D.TypeNameSingle");
 				case TypeNameCase.Plural:
-					return Brivelin.CyCore.Resources.ResourceHelper.GetString("BView2D.TypeNamePlural");
+					return Brivelin.CyCore.ResourceHelper.GetString("BView2D.TypeNamePlural");
 				default:
 					return base.GetTypeName(nameCase);
 			}

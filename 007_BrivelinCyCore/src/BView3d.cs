@@ -93,13 +93,13 @@ namespace Brivelin.CyCore
 			// null list throws here.
 			foreach (object o in propsList)
 			{
-				BaseProperties prop = o as Brivelin.Plugin.BaseProperties;
+				BaseProperties prop = o as Brivelin.CyCore.BaseProperties;
 				if (prop != null)
 				{
 					if (prop.BaseObjectType == pType)
 					{
 						if (prop.BaseObjectSubType == 0)
-							objectProps.Add(prop.Clone() as Brivelin.Plugin.BaseProperties);
+							objectProps.Add(prop.Clone() as Brivelin.CyCore.BaseProperties);
 					}
 				}
 			}
@@ -343,11 +343,11 @@ namespace Brivelin.CyCore
 			switch (nameCase)
 			{
 				case TypeNameCase.Standard:
-					return Brivelin.CyCore.Resources.ResourceHelper.GetString("BView3D.TypeName");
+					return Brivelin.CyCore.ResourceHelper.GetString("BView3D.TypeName");
 				case TypeNameCase.Singular:
-					return Brivelin.CyCore.Resources.ResourceHelper.GetString("BView3D.TypeNameSingle");
+					return Brivelin.CyCore.ResourceHelper.GetString("BView3D.TypeNameSingle");
 				case TypeNameCase.Plural:
-					return Brivelin.CyCore.Resources.ResourceHelper.GetString("BView3D.TypeNamePlural");
+					return Brivelin.CyCore.ResourceHelper.GetString("BView3D.TypeNamePlural");
 				default:
 					return base.GetTypeName(nameCase);
 			}

@@ -355,7 +355,7 @@ namespace Brivelin.CyCore
 				{
 					// Rufen Sie die Dispose-Methoden für von Ihnen enthaltene Member auf
 					// Standarddatenelementen
-					foreach(BaseProperty p in objectProps) {
+					foreach(BaseProperties p in objectProps) {
 						p.Dispose();
 					}
 				}
@@ -657,7 +657,7 @@ namespace Brivelin.CyCore
 				// wird zukünftig von jedem Any-ViewMan unterstützt
 				if (foilSelf.IsSelectable) {
 					// Benachrichtigung darüber, dass die Ebene das aktuell sichtbare ExternalZoom/ViewFoil ist, was nicht mehr angezeigt werden kann.
-					foreach (IViewMan man in doc.ViewManContainer) {
+					foreach (ViewMan man in doc.ViewManContainer) {
 						man.VisibilityFoilRemoved(foilSelf);
 					}
 				}
@@ -1252,7 +1252,7 @@ namespace Brivelin.CyCore
 				fellowObjects = null;
 			}
 			// ReferenceTo-Rekonstruktion basisobjekt-interner Eigenschaften
-			foreach(BaseProperty basePropChild in objectProps) {
+			foreach(BaseProperties basePropChild in objectProps) {
 				basePropChild.OnReconstructReferences();				
 			}
 		}
@@ -1262,7 +1262,7 @@ namespace Brivelin.CyCore
 		/// Initialisiert die an BBase.objectProps angebundene Properties.
 		/// </summary>
 		public virtual void OnDeserializationFinished() {
-			foreach(BaseProperty basePropChild in objectProps) {
+			foreach(BaseProperties basePropChild in objectProps) {
 				basePropChild.OnDeserializationFinished();
 			}
 		}

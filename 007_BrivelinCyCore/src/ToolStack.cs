@@ -65,7 +65,7 @@ namespace Brivelin.CyCore
                 if (result != Tool.Result.GoOn)
                     Pop(result);
                 else if (viewMap != null && viewMap.ViewForm != null)
-                    viewMap.ViewForm.Cursor = Cursors.Default;
+                    viewMap.ViewForm.Cursor = System.Windows.Forms.Cursors.Default;
             }
             else
             {
@@ -219,7 +219,7 @@ namespace Brivelin.CyCore
 
                 Tool topTool = toolStack.Pop(); // evtl. remove cursors
                 if (topTool.CurrentViewMap != null && topTool.CurrentViewMap.ViewForm != null)
-                    topTool.CurrentViewMap.ViewForm.Cursor = Cursors.Default;
+                    topTool.CurrentViewMap.ViewForm.Cursor = System.Windows.Forms.Cursors.Default;
 
                 if (!IsEmpty)
                 {

@@ -1404,7 +1404,7 @@ namespace Brivelin.CyCore
 			string fileName = dialog.ChosenFile;
 
 			Cursor cursor = viewForm.Cursor;
-			viewForm.Cursor = Cursors.WaitCursor;
+			viewForm.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 
 			BMeshObject bmesh = null;
 			try
@@ -1486,7 +1486,7 @@ namespace Brivelin.CyCore
 				if ( BrowseForTexture(ref fileName) )
 				{
 					Cursor oldCursor = viewForm.Cursor;
-					viewForm.Cursor = Cursors.WaitCursor;
+					viewForm.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 
 					backpicURL = fileName;
 					ITexture backImage = SceneManager.LoadTexture( backpicURL, FileTypeCategoryType.Image );
@@ -1508,7 +1508,7 @@ namespace Brivelin.CyCore
 				if ( BrowseForTexture(ref fileName) )
 				{
 					Cursor oldCursor = viewForm.Cursor;
-					viewForm.Cursor = Cursors.WaitCursor;
+					viewForm.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 
 					backpicURL = fileName;
 					ITexture backImage = SceneManager.LoadTexture( backpicURL, FileTypeCategoryType.Image );
@@ -1528,7 +1528,7 @@ namespace Brivelin.CyCore
 				if ( BrowseForTexture(ref fileName) )
 				{
 					Cursor oldCursor = viewForm.Cursor;
-					viewForm.Cursor = Cursors.WaitCursor;
+					viewForm.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 
 					backpicURL = fileName;
 					ITexture backImage = SceneManager.LoadTexture( backpicURL, FileTypeCategoryType.Image );
@@ -1548,7 +1548,7 @@ namespace Brivelin.CyCore
 				if ( BrowseForTexture(ref fileName) )
 				{
 					Cursor oldCursor = viewForm.Cursor;
-					viewForm.Cursor = Cursors.WaitCursor;
+					viewForm.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 
 					backpicURL = fileName;
 					ITexture backImage = SceneManager.LoadTexture( backpicURL, FileTypeCategoryType.Image );
@@ -1626,7 +1626,7 @@ namespace Brivelin.CyCore
 			raytracing = true;
 
 			Cursor oldCursor = viewForm.Cursor;
-			viewForm.Cursor = Cursors.WaitCursor;
+			viewForm.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 
 			IRendererImage raytraceRenderer = (IRendererImage)SceneManager.CreateRenderer( "CyRenderingVRay" );
 			raytraceRenderer.GotWindow( viewForm.Handle );
@@ -1665,7 +1665,7 @@ namespace Brivelin.CyCore
 			raytracing = true;
 
 			Cursor oldCursor = viewForm.Cursor;
-			viewForm.Cursor = Cursors.WaitCursor;
+			viewForm.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 
 			IRendererImage raytraceRenderer = (IRendererImage)SceneManager.CreateRenderer( "CyRenderingVRay" );
 			raytraceRenderer.GotWindow( viewForm.Handle );

@@ -322,14 +322,14 @@ public class View2DPropertiesPage :
     _SameAdjustments.CheckedChanged += new System.EventHandler(_OnClipFillPropsApplyGenerally);
     resources.ApplyResources(_SectionlineLabel1, "_SectionlineLabel1");
     _SectionlineLabel1.Name = "_SectionlineLabel1";
-    ((System.Windows.Forms.Control) (_filPropPrev)).Cursor = Cursors.Hand;
+    ((System.Windows.Forms.Control) (_filPropPrev)).Cursor = System.Windows.Forms.Cursors.Hand;
     _filPropPrev.FillProperties = null;
     resources.ApplyResources(_filPropPrev, "_filPropPrev");
     ((System.Windows.Forms.Control) (_filPropPrev)).Name = "_filPropPrev";
     _filPropPrev.PropertiesChanged += new PropertiesChangedEventHandler(_OnFillChanged);
     resources.ApplyResources(_SectionlineLabel, "_SectionlineLabel");
     _SectionlineLabel.Name = "_SectionlineLabel";
-    ((System.Windows.Forms.Control) (_linePropPrev)).Cursor = Cursors.Hand;
+    ((System.Windows.Forms.Control) (_linePropPrev)).Cursor = System.Windows.Forms.Cursors.Hand;
     resources.ApplyResources(_linePropPrev, "_linePropPrev");
     ((System.Windows.Forms.Control) (_linePropPrev)).Name = "_linePropPrev";
     _linePropPrev.PropertiesChanged += new PropertiesChangedEventHandler(_OnLineChanged);
