@@ -517,28 +517,28 @@ namespace Brivelin.CyCore
                 if (plane == null)
                     continue;
                 PlaneSide side = plane.GetPlaneSide(vec1);
-                if (side == PlaneSide.PLANE_INSIDE || side == PlaneSide.PLANE_COLPLANAR)
+                if (side == PlaneSide.Positive || side == PlaneSide.Coplanar)
                     continue;
                 side = plane.GetPlaneSide(vec2);
-                if (side == PlaneSide.PLANE_INSIDE || side == PlaneSide.PLANE_COLPLANAR)
+                if (side == PlaneSide.Positive || side == PlaneSide.Coplanar)
                     continue;
                 side = plane.GetPlaneSide(vec3);
-                if (side == PlaneSide.PLANE_INSIDE || side == PlaneSide.PLANE_COLPLANAR)
+                if (side == PlaneSide.Positive || side == PlaneSide.Coplanar)
                     continue;
                 side = plane.GetPlaneSide(vec4);
-                if (side == PlaneSide.PLANE_INSIDE || side == PlaneSide.PLANE_COLPLANAR)
+                if (side == PlaneSide.Positive || side == PlaneSide.Coplanar)
                     continue;
                 side = plane.GetPlaneSide(vec5);
-                if (side == PlaneSide.PLANE_INSIDE || side == PlaneSide.PLANE_COLPLANAR)
+                if (side == PlaneSide.Positive || side == PlaneSide.Coplanar)
                     continue;
                 side = plane.GetPlaneSide(vec6);
-                if (side == PlaneSide.PLANE_INSIDE || side == PlaneSide.PLANE_COLPLANAR)
+                if (side == PlaneSide.Positive || side == PlaneSide.Coplanar)
                     continue;
                 side = plane.GetPlaneSide(vec7);
-                if (side == PlaneSide.PLANE_INSIDE || side == PlaneSide.PLANE_COLPLANAR)
+                if (side == PlaneSide.Positive || side == PlaneSide.Coplanar)
                     continue;
                 side = plane.GetPlaneSide(vec8);
-                if (side == PlaneSide.PLANE_INSIDE || side == PlaneSide.PLANE_COLPLANAR)
+                if (side == PlaneSide.Positive || side == PlaneSide.Coplanar)
                     continue;
                 // if we come here one pro plane is negative -> bBox outside
                 return false;
@@ -670,20 +670,20 @@ namespace Brivelin.CyCore
                 if (plane == null)
                     continue;
                 CyMath.Util.PlaneSide side = plane.GetPlaneSide(point);
-                if (side == PlaneSide.PLANE_OUTSIDE)
+                if (side == PlaneSide.Negative)
                     // if we come here one pro plane is negative
-                    return PlaneSide.PLANE_OUTSIDE;
-                if (side == CyMath.Util.PlaneSide.PLANE_COLPLANAR)
+                    return PlaneSide.Negative;
+                if (side == CyMath.Util.PlaneSide.Coplanar)
                     isOnPlane = true;
             }
             if (isOnPlane)
-                return CyMath.Util.PlaneSide.PLANE_COLPLANAR;
-            return PlaneSide.PLANE_INSIDE;
+                return CyMath.Util.PlaneSide.Coplanar;
+            return PlaneSide.Positive;
         }
 
         protected virtual bool InsideClipPlanes(Vector3 point, CyMath.Plane[] clippingPlanes)
         {
-             return CyMath.Util.PlaneSide.PLANE_OUTSIDE != this.GetClipPlanesSide(point, clippingPlanes); 
+             return CyMath.Util.PlaneSide.Negative != this.GetClipPlanesSide(point, clippingPlanes); 
         }
 
         /// <summary>
@@ -1221,7 +1221,7 @@ namespace Brivelin.CyCore
 							if (point3 == null)
 								continue;
 							PlaneSide side = plane.GetPlaneSide (point3);
-							if (side != PlaneSide.PLANE_INSIDE && side != CyMath.Util.PlaneSide.PLANE_COLPLANAR)
+							if (side != PlaneSide.Positive && side != CyMath.Util.PlaneSide.Coplanar)
 								continue;
 							theyAreInside = true;
 							break;

@@ -1471,7 +1471,7 @@ namespace Brivelin.CyCore
 			{	// Background-Color
 				ColorDialog dialog = new ColorDialog();
 				System.Drawing.Color backColor = new System.Drawing.Color();
-				worldView.BackgroundColor.CopyValuesTo( backColor );
+				worldView.BackgroundColor.CopyValuesTo( out backColor );
 				dialog.Color = backColor;
 				if ( dialog.ShowDialog() == DialogResult.OK )
 				{
@@ -2033,7 +2033,7 @@ namespace Brivelin.CyCore
 					if ( view3d != null )
 					{
 						System.Drawing.Color backColor = new System.Drawing.Color();
-						value.CopyValuesTo( backColor );
+						value.CopyValuesTo( out backColor );
 						view3d.VisuProps.BackgroundColor = backColor;
 					}
 
@@ -2104,7 +2104,7 @@ namespace Brivelin.CyCore
 					if ( view3d != null )
 					{
 						System.Drawing.Color backColor = new System.Drawing.Color();
-						value.CopyValuesTo( backColor );
+						value.CopyValuesTo( out backColor );
 						view3d.VisuProps.TopColor = backColor;
 					}
 
@@ -2132,7 +2132,7 @@ namespace Brivelin.CyCore
 					if ( view3d != null )
 					{
 						System.Drawing.Color backColor = new System.Drawing.Color();
-						value.CopyValuesTo( backColor );
+						value.CopyValuesTo( out backColor );
 						view3d.VisuProps.HighColor = backColor;
 					}
 
@@ -2161,7 +2161,7 @@ namespace Brivelin.CyCore
 					if ( view3d != null )
 					{
 						System.Drawing.Color backColor = new System.Drawing.Color();
-						value.CopyValuesTo( backColor );
+						value.CopyValuesTo( out backColor );
 						view3d.VisuProps.LowColor = backColor;
 					}
 				}
@@ -2188,7 +2188,7 @@ namespace Brivelin.CyCore
 					if ( view3d != null )
 					{
 						System.Drawing.Color backColor = new System.Drawing.Color();
-						value.CopyValuesTo( backColor );
+						value.CopyValuesTo( out backColor );
 						view3d.VisuProps.BottomColor = backColor;
 					}
 				}

@@ -173,8 +173,8 @@ namespace Brivelin.CyCore.Settings
 			this.SnapPointRadius = viewMap.SnapPointDrawingRadius;
 			// The colors are copied through ref into the backing fields, because a property getter
 			// would return a copy and the write would be lost.
-			viewMap.SnapPointColor.CopyValuesTo(this.snapPointColor);
-			viewMap.SnapPointHighlightColor.CopyValuesTo(this.snapPointHighlightColor);
+			viewMap.SnapPointColor.CopyValuesTo(out this.snapPointColor);
+			viewMap.SnapPointHighlightColor.CopyValuesTo(out this.snapPointHighlightColor);
 			this.SnapPointTransparency = viewMap.SnapPointTransparency;
 			this.ShowMeasurements = viewMap.MeasurementsVisible;
 		}

@@ -229,12 +229,12 @@ public class ViewSettings : BaseProperties, ICyDialogPageProvider, ICyDialogDefa
 	{
 		DisplayMode = viewMap.DisplayMode;
 		BackgroundMode = viewMap.BackgroundMode;
-		viewMap.BackgroundColor.CopyValuesTo(backgroundColor);
+		viewMap.BackgroundColor.CopyValuesTo(out backgroundColor);
 		BackgroundImage = viewMap.BackgroundImageFileName;
-		viewMap.BackgroundTopColor.CopyValuesTo(topColor);
-		viewMap.BackgroundHighColor.CopyValuesTo(highColor);
-		viewMap.BackgroundLowColor.CopyValuesTo(lowColor);
-		viewMap.BackgroundBottomColor.CopyValuesTo(bottomColor);
+		viewMap.BackgroundTopColor.CopyValuesTo(out topColor);
+		viewMap.BackgroundHighColor.CopyValuesTo(out highColor);
+		viewMap.BackgroundLowColor.CopyValuesTo(out lowColor);
+		viewMap.BackgroundBottomColor.CopyValuesTo(out bottomColor);
 	}
 
 	internal static string GetAbsoluteFilePath(string file)
