@@ -152,9 +152,10 @@ namespace Brivelin.CyCore
 			}
 		}
 		/// <summary>
-		/// the application's own licence component; null until the licence state is read
+		/// the application's own licence component; made with the class, so its licence state is read
+		/// before anything asks it
 		/// </summary>
-		internal static A.TA a_;
+		internal static readonly A.TA a_ = new A.TA();
 		internal static A.TA ApplicationInformation
 		{
 			get

@@ -243,7 +243,7 @@ namespace Brivelin.CyCore
 			}
 			catch (Exception error)
 			{
-				Logging.Log(this, ">>> BConstructionalElement.Insert2DRep", error.StackTrace);
+				Logging.Log(this, ">>> BConstructionalElement.Insert2DRep", error.StackTrace, LoggingType.ExceptionCaught);
 			}
 		}
 
@@ -302,7 +302,7 @@ namespace Brivelin.CyCore
 			}
 			catch (Exception error)
 			{
-				Logging.Log(this, ">>> Beam.Insert2DRep", error.StackTrace);
+				Logging.Log(this, ">>> Beam.Insert2DRep", error.StackTrace, LoggingType.ExceptionCaught);
 			}
 		}
 
@@ -325,7 +325,7 @@ namespace Brivelin.CyCore
 			}
 			catch (Exception error)
 			{
-				Logging.Log(this, ">>> BConstructionalElement.Insert3DRep", error.StackTrace);
+				Logging.Log(this, ">>> BConstructionalElement.Insert3DRep", error.StackTrace, LoggingType.ExceptionCaught);
 			}
 		}
 

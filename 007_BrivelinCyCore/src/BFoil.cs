@@ -1109,7 +1109,7 @@ namespace Brivelin.CyCore
                                                                     BaseObjectEventDescription.ObjectFinalizedUpdate,
                                                                     null);
 
-                            o.OnModified(updateArgs);
+                            o.RaiseBaseObjectModified(updateArgs);
                         }
                     }
                 }

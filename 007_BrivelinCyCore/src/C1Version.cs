@@ -24,7 +24,7 @@ namespace Brivelin.CyCore {
                     // A viewer never counts as expired, whatever the licence component reports.
                     if (IsViewer) return false;
 
-                    ILicenseComponent licenseComponent = Application.LicenseComponent;
+                    ILicenseComponent licenseComponent = Application.a_;
                     // Expired only when unlicensed and the trial has run out; a licensed component
                     // is never expired even if its trial flag is set.
                     if (licenseComponent.IsLicensed == false && licenseComponent.TrialExpired) {
@@ -41,7 +41,7 @@ namespace Brivelin.CyCore {
 
         public bool BaseModulIsLicensed {
             get {
-                ILicenseComponent licenseComponent = Application.LicenseComponent;
+                ILicenseComponent licenseComponent = Application.a_;
                 // A missing licence component counts as licensed; only a present, unlicensed
                 // component returns false.
                 if (licenseComponent != null && !licenseComponent.IsLicensed) {

@@ -38,6 +38,19 @@ namespace Brivelin.CyCore.Collections
 		{
 		}
 		
+		/// <summary>
+		/// Takes the entries of dictionary, sorted by comparer (Comparer.Default when null).
+		/// </summary>
+		public BaseObjectISceneNodeDictionary(IDictionary dictionary, IComparer comparer): this(comparer, (dictionary == null ? 0 : dictionary.Count))
+		{
+			if (dictionary == null)
+				throw new ArgumentNullException("dictionary");
+			dictionary.Keys.CopyTo(_data.Keys, 0);
+			dictionary.Values.CopyTo(_data.Values, 0);
+			Array.Sort(_data.Keys, _data.Values, _data.Comparer);
+			_data.Count = dictionary.Count;
+		}
+
 		public BaseObjectISceneNodeDictionary(int capacity)
 		{
 			if (capacity < 0)

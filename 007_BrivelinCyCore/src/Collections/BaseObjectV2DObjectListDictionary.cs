@@ -45,6 +45,19 @@ namespace Brivelin.CyCore.Collections
 		}
 
 		/// <summary>
+		/// Takes the entries of dictionary, sorted by comparer (Comparer.Default when null).
+		/// </summary>
+		public BaseObjectV2DObjectListDictionary(IDictionary dictionary, IComparer comparer): this(comparer, (dictionary == null ? 0 : dictionary.Count))
+		{
+			if (dictionary == null)
+				throw new ArgumentNullException("dictionary");
+			dictionary.Keys.CopyTo(_data.Keys, 0);
+			dictionary.Values.CopyTo(_data.Values, 0);
+			Array.Sort(_data.Keys, _data.Values, _data.Comparer);
+			_data.Count = dictionary.Count;
+		}
+
+		/// <summary>
 		/// A capacity of 0 is allowed and yields empty arrays. The first insert then grows them to
 		/// 16.
 		/// </summary>

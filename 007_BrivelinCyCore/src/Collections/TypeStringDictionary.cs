@@ -474,7 +474,7 @@ namespace Brivelin.CyCore.Collections {
             return new Enumerator(_data);
         }
         IEnumerator IEnumerable.GetEnumerator() {
-            return GetEnumerator();
+            return (IEnumerator) GetEnumerator();
         }
 
         public Type GetKey(int index) {
@@ -930,7 +930,7 @@ namespace Brivelin.CyCore.Collections {
                 return new KeyEnumerator(_data);
             }
             IEnumerator IEnumerable.GetEnumerator() {
-                return GetEnumerator();
+                return (IEnumerator) GetEnumerator();
             }
 
             public int IndexOf(Type key) {
@@ -1110,7 +1110,7 @@ namespace Brivelin.CyCore.Collections {
                 return new ValueEnumerator(_data);
             }
             IEnumerator IEnumerable.GetEnumerator() {
-                return GetEnumerator();
+                return (IEnumerator) GetEnumerator();
             }
 
             public int IndexOf(string value) {
