@@ -1493,9 +1493,9 @@ namespace Brivelin.CyCore
 				// Verwende immer einen Tree- bzw. Aufrufinterfaces zur Bearbeitung der verschachtelten Objekte.
 				pageDialog = new CyTreeDialog(createFlags);
 			} else if (objectProps.Count > 0) {
-				if (objectProps[0].PreferedPageDialog == PageDialogType.HasListDialog) {
+				if (objectProps[0].PreferedPageDialog == PageDialogType.ListDialog) {
 					pageDialog = new CyListDialog(createFlags);
-				} else if (objectProps[0].PreferedPageDialog == PageDialogType.HasTreeDialog) {
+				} else if (objectProps[0].PreferedPageDialog == PageDialogType.TreeDialog) {
 					pageDialog = new CyTreeDialog(createFlags);
 				} else {
 					pageDialog = new CyListDialog(createFlags);

@@ -465,7 +465,7 @@ namespace Brivelin.CyCore
 			{
 				// The +0.5 aims at the pixel centre. A hit is stored for the next mouse-down or
 				// mouse-up to pick or drag. A miss clears the stored pick only once.
-				if ( worldView.SnapCursor( e.X+0.5, e.Y+0.5, world, camera, (ISceneNode)null, SnapFlags.All, (double)Application.Settings.Snap.SnapRadius, ref snapResult ) )
+				if ( worldView.SnapCursor( e.X+0.5, e.Y+0.5, world, camera, (ISceneNode)null, SnapFlags.SnapOnAll, (double)Application.Settings.Snap.SnapRadius, ref snapResult ) )
 				{
 					lastPickedObject = snapResult.NodeHit;
 					lastPickedPosition = snapResult.PointHit;
@@ -1078,7 +1078,7 @@ namespace Brivelin.CyCore
 			Vector2 initialDC = worldView.WCtoDC( point );
 
 			SnapResult snapResult = default(SnapResult);
-			if ( worldView.SnapCursor( initialDC.x, initialDC.y, world, camera, snapInfo.IgnoreObjects, SnapFlags.All, (double)Application.Settings.Snap.SnapRadius, ref snapResult ) )
+			if ( worldView.SnapCursor( initialDC.x, initialDC.y, world, camera, snapInfo.IgnoreObjects, SnapFlags.SnapOnAll, (double)Application.Settings.Snap.SnapRadius, ref snapResult ) )
 			{
 				SnapData snapData = new SnapData( snapResult.PointHit.GetDistanceTo(point), initialDC, SnapData.SnapType.Point );
 				snapData.SnapPointWC = snapResult.PointHit;
@@ -1087,13 +1087,13 @@ namespace Brivelin.CyCore
 				// An exact Vertices or Curves result snaps to a line. A result that has both flags
 				// set counts as an intersection. Other results keep the point type set in the
 				// constructor.
-				if ( snapResult.SnappedOn == SnapFlags.Vertices || snapResult.SnappedOn == SnapFlags.Curves )
+				if ( snapResult.SnappedOn == SnapFlags.SnapOnPoints || snapResult.SnappedOn == SnapFlags.SnapOnEdges )
 				{
 					snapData.SnapLineWC = snapResult.LineHit;
 					snapData.SnapLine = new Line2( worldView.WCtoDC(snapResult.LineHit.p1), worldView.WCtoDC(snapResult.LineHit.p2) );
 					snapData.Type = SnapData.SnapType.Line;
 				}
-				else if ( snapResult.SnappedOn.HasFlag(SnapFlags.Vertices) && snapResult.SnappedOn.HasFlag(SnapFlags.Curves) )
+				else if ( snapResult.SnappedOn.HasFlag(SnapFlags.SnapOnPoints) && snapResult.SnappedOn.HasFlag(SnapFlags.SnapOnEdges) )
 				{
 					snapData.SnapLineWC = snapResult.LineHit;
 					snapData.SnapLine = new Line2( worldView.WCtoDC(snapResult.LineHit.p1), worldView.WCtoDC(snapResult.LineHit.p2) );
@@ -1172,7 +1172,7 @@ namespace Brivelin.CyCore
 				ISceneNode visuResult = null;
 				Vector3 pickedPosition = new Vector3();
 
-				if ( worldView.PickObject( point.X+0.5, point.Y+0.5, world, camera, ref visuResult, pickedPosition, SnapFlags.All, 10 ) )
+				if ( worldView.PickObject( point.X+0.5, point.Y+0.5, world, camera, ref visuResult, pickedPosition, SnapFlags.SnapOnAll, 10 ) )
 				{
 					if ( visuResult != null )
 					{
@@ -2522,7 +2522,7 @@ namespace Brivelin.CyCore
 				// Walks along the pick ray: each hit moves the ray origin just past the hit point,
 				// so the next PickObject call finds the object behind it. This collects every
 				// object under the cursor, from front to back.
-				while( worldView.PickObject(screenPosition, ray, ignoreObject, world, camera, ref visuResult, pickedPosition, SnapFlags.All, 5.0) )
+				while( worldView.PickObject(screenPosition, ray, ignoreObject, world, camera, ref visuResult, pickedPosition, SnapFlags.SnapOnAll, 5.0) )
 				{
 					++escapeBreak;
 					if ( escapeBreak > 100 )
