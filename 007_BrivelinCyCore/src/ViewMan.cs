@@ -184,7 +184,7 @@ namespace Brivelin.CyCore
         {
             get { return viewManVersion; }
             // The version can only rise. For example, setting 2 when it holds 3 leaves 3.
-            set { viewManVersion = Util.Max(viewManVersion, value); }
+            set { viewManVersion = Brivelin.CyMath.Util.Max(viewManVersion, value); }
         }
         /// <summary>
         /// <b>True</b>, if it is in a frozen state, <b>false</b> otherwise.

@@ -271,7 +271,7 @@ namespace Brivelin.CyCore.Collections
 		}
 		System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator()
 		{
-			return (IEnumerator) GetEnumerator();
+			return (System.Collections.IEnumerator) GetEnumerator();
 		}
 		public int IndexOf(Brivelin.CyCore.V2D.V2DBoundingBox value)
 		{

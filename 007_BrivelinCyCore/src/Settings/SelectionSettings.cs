@@ -294,7 +294,7 @@ namespace Brivelin.CyCore.Settings
                 CyConfigOption option = category.Options[string.Format(A.UA.L(53239), CyConfig.DefaultTypeSubTypeSeparator, index), true];
                 if (option != null)
                 {
-                    option.Value = CyUtil.Serialization.Util.GetSmartTypeDescription(type);
+                    option.Value = Brivelin.PrilaZo.Serialization.Util.GetSmartTypeDescription(type);
                     // The index advances only on a written option, keeping stored indices
                     // contiguous for the reader.
                     index++;

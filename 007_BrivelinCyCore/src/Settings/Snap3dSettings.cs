@@ -220,7 +220,7 @@ namespace Brivelin.CyCore.Settings
 			// root level? (Editor)... in this case the caller defined the container node to add our page to
 			// Note that the container page node is 'externally managed', which leaves the actual
 			// UI visibility and tree-node handling to the owner of the pageContainer!
-			page.ListImage = ResourceHelper.LoadBitmap("Resources.DefaultsSnap.ico");
+			page.ListImage = Brivelin.CyCore.ResourceHelper.LoadBitmap("Resources.DefaultsSnap.ico");
 			// Only top level containers show a tree image, so this page gets a list image only.
 			page.TreeImage = null;		// provide images for top-level containers (CyPage) only
 			// With a parent node the page becomes a child of it; without one it goes straight into
