@@ -1,6 +1,5 @@
 using System;
 using System.Collections;
-using A=VRmsk.A;
 using System.Drawing;
 using System.Runtime.Serialization;
 using Brivelin.PrilaZo;

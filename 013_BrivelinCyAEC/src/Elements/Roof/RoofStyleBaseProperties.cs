@@ -20,7 +20,6 @@ using GarmeZo;
 
 namespace Brivelin.CyAEC.Elements.Roof
 {
-	using A = Anqs;
 
 
 	/// <summary>
