@@ -6,11 +6,6 @@ using Brivelin.CyCore;
 
 namespace Brivelin.CyAEC.Elements.OpeningConstruction
 {
-    ///<summary>Interface for <see cref="Construction"/> loaders</summary>
-    public interface IConstructionLoader : ILoader, IBrivelinLoader
-    {
-    }
-
     ///<summary>Construction loader</summary>
     public class ConstructionLoader : IConstructionLoader, ILoaderPreviewProvider
     {

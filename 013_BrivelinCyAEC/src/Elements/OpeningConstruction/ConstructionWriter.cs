@@ -6,11 +6,6 @@ using Brivelin.CyCore;
 
 namespace Brivelin.CyAEC.Elements.OpeningConstruction
 {
-    ///<summary>Interface for <see cref="Construction"/> writers</summary>
-    public interface IConstructionWriter : IWriter, IBrivelinWriter
-    {
-    }
-
     ///<summary>Construction writer</summary>
     public class ConstructionWriter : Writer, IConstructionWriter
     {

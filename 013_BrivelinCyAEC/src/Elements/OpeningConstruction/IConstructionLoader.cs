@@ -2,7 +2,7 @@ using Brivelin.PrilaZo.IO;
 
 namespace Brivelin.CyAEC.Elements.OpeningConstruction
 {
-  public interface IConstructionLoader : ILoader
+  public interface IConstructionLoader : ILoader, IBrivelinLoader
   {
     /// <summary>
     /// Returns the construction read from the named file.

@@ -10,20 +10,6 @@ using Brivelin.CyGUI.Base;
 using Brivelin.CyCatalog;
 namespace Brivelin.CyAEC.Elements.Openings
 {
-	/// <summary>
-	/// The numeric values are not in declaration order. They are written to the defaults as ints
-	/// and passed to the base constructor as the subtype, so changing a number changes how stored
-	/// data is read.
-	/// </summary>
-	public enum HoleType {
-		Other				= 0,
-		Balustrade			= 4,
-		Door				= 1,
-		Bow				= 2,
-		Window				= 3,
-		RectBay				= 5
-	}
-
 	// ------------------------------------------------------------
 	/// <summary>
 	/// Properties class of BaseHole.
