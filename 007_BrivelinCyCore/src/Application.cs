@@ -1200,7 +1200,7 @@ namespace Brivelin.CyCore
 		{
 			if(s_plugInHost != null)
 			{
-				s_plugInHost.NotifyApplicationClosing(e);
+				s_plugInHost.OnApplicationClosing(e);
 			}
 		}
 		/// <summary>

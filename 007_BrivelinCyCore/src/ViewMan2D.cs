@@ -471,7 +471,7 @@ namespace Brivelin.CyCore
                                 selOccurred = true;
                             }
                         }
-                        if (settings.Selection.FrameSelection == SelectionSettings.FrameSelectionType.InsideFrame)
+                        if (settings.Selection.FrameSelection == SelectionSettings.FrameSelectionType.CompleteInFrame)
                         {
                             if (poly.IsInside(selectionRect))
                             {
@@ -1074,7 +1074,7 @@ namespace Brivelin.CyCore
                                        int priority, Line2/*!*/line2d)
         {
             // Line based on GDIPlus Pen ?
-            if (lineProps.LineStyle == LineStyle.GDIDeviation)
+            if (lineProps.LineStyle == LineStyle.CustomTemplateExcursion)
             {
                 // The style from the shared list is cloned, so settings made on one line's style
                 // cannot leak into other lines using the same pen style.
@@ -2209,7 +2209,7 @@ namespace Brivelin.CyCore
                     {
                         // Only a single crossing point counts as a hit. Collinear overlaps do not
                         // select the object. The break keeps each base object at most once.
-                        if (res.Type == Intersection2.LineIntersectionType.OneIntersectionPoint)
+                        if (res.Type != Intersection2.LineIntersectionType.None)
                         {
                             // add to result, comparator will do sorting
                             int     result = theList.Add(bo);
@@ -2260,7 +2260,7 @@ namespace Brivelin.CyCore
                     // The intersection is found in the view plane and mapped back to world
                     // coordinates. The depth along the view direction is therefore that of the
                     // view plane, not of the measure line.
-                    if (li.Type == Intersection2.LineIntersectionType.OneIntersectionPoint)
+                    if (li.Type != Intersection2.LineIntersectionType.None)
                     {
                         // we drop the z-coordinate -> transform to WC (ONE HINT!!!) check for doublettes 
                         Vector3             isector = this.ViewManCtoWC(new Vector3(li.IntersectionPoint));

@@ -1127,7 +1127,7 @@ namespace Brivelin.CyCore
 
 									Line2.IntersectLineResult result2 = line1.IntersectLine(line2, smallestDistSnapPoint);
 
-								if (result2 == Line2.IntersectLineResult.NoIntersect) continue;
+								if (result2 == Line2.IntersectLineResult.None) continue;
 
 									// Intersections outside one of the segments are accepted only
 									// where that segment belongs to an infinite helper line.
@@ -2195,7 +2195,7 @@ namespace Brivelin.CyCore
 			float  widthOriginal = lineProps.Width;
 			Pen    pen           = null;
 
-			if (lineProps.LineStyle == LineStyle.GDI)
+			if (lineProps.LineStyle == LineStyle.Solid)
 			{
 				pen = new Pen(lineProps.LineColor);
 				if (pen != null)
@@ -2209,7 +2209,7 @@ namespace Brivelin.CyCore
 					if (!Application.Settings.Common.ShowLineWidth && !Application.IsPrinting) pen.Width = 1f;
 				}
 			}
-			else if (lineProps.LineStyle == LineStyle.DINProperty)
+			else if (lineProps.LineStyle == LineStyle.DIN_128_21)
 			{
 				GDILineStyle style = LineStyleTable.GetGDILineStyle(lineProps.PenStyle);
 				if (style != null) pen = CreateDINLineStylePen(graphics, lineProps, lenght, scale, widthOriginal, pen, style);
@@ -2278,7 +2278,7 @@ namespace Brivelin.CyCore
 		{ 
 			if (lineProps == null) throw new BaseArgumentNullException("lineProps");
 
-			if (lineProps.LineStyle == LineStyle.DINProperty)
+			if (lineProps.LineStyle == LineStyle.DIN_128_21)
 			{
 				if (v2obj is V2DLine)
 				{
@@ -2286,7 +2286,7 @@ namespace Brivelin.CyCore
 					return CreateDINLineStyleLineProperties(graphics, lineProps, v2dLine.Line.Length);
 				}
 			}
-			else if (lineProps.LineStyle == LineStyle.GDI)
+			else if (lineProps.LineStyle == LineStyle.Solid)
 			{
 				V2DLine v2dLine = v2obj as V2DLine;
 				return CreateDINLineStyleLineProperties(graphics, lineProps, v2dLine.Line.Length);

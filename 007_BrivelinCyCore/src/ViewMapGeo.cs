@@ -1175,7 +1175,7 @@ namespace Brivelin.CyCore
                 itp.ItemText = dlg.CurrentValue;
                 BaseObject bo = itp as BaseObject;
                 if (bo != null)
-                    bo.onBaseObjectChanged(new BaseObjectEventArgs(bo, BaseObjectEventDescription.ObjectChanged, null));
+                    bo.RaiseBaseObjectModified(new BaseObjectEventArgs(bo, BaseObjectEventDescription.ObjectChanged, null));
             }
         }
 
