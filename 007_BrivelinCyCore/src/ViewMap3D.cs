@@ -1489,7 +1489,7 @@ namespace Brivelin.CyCore
 					viewForm.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 
 					backpicURL = fileName;
-					ITexture backImage = SceneManager.LoadTexture( backpicURL, FileTypeCategoryType.Image );
+					ITexture backImage = SceneManager.LoadTexture( backpicURL, FileTypeCategoryType.Backgrounds );
 					if ( backImage != null )
 					{
 						worldView.BackgroundImage = backImage;
@@ -1511,7 +1511,7 @@ namespace Brivelin.CyCore
 					viewForm.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 
 					backpicURL = fileName;
-					ITexture backImage = SceneManager.LoadTexture( backpicURL, FileTypeCategoryType.Image );
+					ITexture backImage = SceneManager.LoadTexture( backpicURL, FileTypeCategoryType.Backgrounds );
 					if ( backImage != null )
 					{
 						worldView.BackgroundImage = backImage;
@@ -1531,7 +1531,7 @@ namespace Brivelin.CyCore
 					viewForm.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 
 					backpicURL = fileName;
-					ITexture backImage = SceneManager.LoadTexture( backpicURL, FileTypeCategoryType.Image );
+					ITexture backImage = SceneManager.LoadTexture( backpicURL, FileTypeCategoryType.Backgrounds );
 					if ( backImage != null )
 					{
 						worldView.BackgroundImage = backImage;
@@ -1551,7 +1551,7 @@ namespace Brivelin.CyCore
 					viewForm.Cursor = System.Windows.Forms.Cursors.WaitCursor;
 
 					backpicURL = fileName;
-					ITexture backImage = SceneManager.LoadTexture( backpicURL, FileTypeCategoryType.Image );
+					ITexture backImage = SceneManager.LoadTexture( backpicURL, FileTypeCategoryType.Backgrounds );
 					if ( backImage != null )
 					{
 						worldView.BackgroundImage = backImage;
@@ -2069,7 +2069,7 @@ namespace Brivelin.CyCore
 				}
 
 				backpicURL = value;
-				ITexture backImage = SceneManager.LoadTexture( backpicURL, FileTypeCategoryType.Image );
+				ITexture backImage = SceneManager.LoadTexture( backpicURL, FileTypeCategoryType.Backgrounds );
 				if ( backImage != null )
 				{
 					worldView.BackgroundImage = backImage;

@@ -37,8 +37,8 @@ namespace Brivelin.CyCore.Serialization
     {
       SupportedFileTypes.Add( new FileTypeDescription( ResourceHelper.GetString( A.UA.L( 28932 ) ) , A.UA.L( 3054 ) ) );
       base.WriterOptions.AddDefaultPreviewProperties( true , PreviewSize , PreviewSize );
-      base.WriterOptions.AddDefaultIncludeObjectsProperty( FileEmbeddingType.ALWAYS_EMBED_FILE );
-      base.WriterOptions.AddDefaultIncludeTexturesProperty( FileEmbeddingType.NEVER_EMBED_FILE );
+      base.WriterOptions.AddDefaultIncludeObjectsProperty( FileEmbeddingType.Always );
+      base.WriterOptions.AddDefaultIncludeTexturesProperty( FileEmbeddingType.Never );
     }
     public override string Name
     {
