@@ -25,7 +25,7 @@ namespace Brivelin.CyCore.Settings
             // Constructor defaults mirror the fallbacks used when deserializing and when reading
             // configuration defaults, except environment lighting intensity, which is 1 here but 2
             // in the deserialization constructor.
-            this.aaMode = AntialiasMode.OneLevel;
+            this.aaMode = AntialiasMode.None;
 
             this.ambientOcclusion = false;
             this.ambientOcclusionIntensity = 0.75;
@@ -66,7 +66,7 @@ namespace Brivelin.CyCore.Settings
         {
             // Each key falls back to a default when absent from the stream, so data written before
             // a key existed still loads.
-            this.aaMode = Util.Deserialize<AntialiasMode>(info, "AAPreviewMode", AntialiasMode.OneLevel);
+            this.aaMode = Util.Deserialize<AntialiasMode>(info, "AAPreviewMode", AntialiasMode.None);
 
             this.ambientOcclusion = Util.Deserialize<bool>(info, "AmbientOcclusion", false);
             this.ambientOcclusionIntensity = Util.Deserialize<double>(info, "AmbientOcclusionIntensity", 0.75);
@@ -337,7 +337,7 @@ namespace Brivelin.CyCore.Settings
 
             // Keys must match those in WriteDefaults exactly, or saved values are never read back
             // and defaults are used instead.
-            this.aaMode = configCategory.GetValue("AAPreviewMode", AntialiasMode.OneLevel);
+            this.aaMode = configCategory.GetValue("AAPreviewMode", AntialiasMode.None);
 
             this.ambientOcclusion = configCategory.GetValue("AmbientOcclusion", false);
             this.ambientOcclusionIntensity = configCategory.GetValue("AmbientOcclusionIntensity", 0.75);

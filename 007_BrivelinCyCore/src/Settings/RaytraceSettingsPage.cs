@@ -58,19 +58,19 @@ namespace Brivelin.CyCore.Settings
 				// High, VeryHigh. A mode not listed leaves the current selection.
 				switch (settings.AAMode)
 				{
-					case AntialiasMode.Low:
+					case AntialiasMode.None:
 						antialiasComboBox.SelectedIndex = 0;
 						break;
 
-					case AntialiasMode.Medium:
+					case AntialiasMode.Light:
 						antialiasComboBox.SelectedIndex = 1;
 						break;
 
-					case AntialiasMode.High:
+					case AntialiasMode.Middle:
 						antialiasComboBox.SelectedIndex = 2;
 						break;
 
-					case AntialiasMode.VeryHigh:
+					case AntialiasMode.Strong:
 						antialiasComboBox.SelectedIndex = 3;
 						break;
 				}
@@ -133,19 +133,19 @@ namespace Brivelin.CyCore.Settings
 				switch (antialiasComboBox.SelectedIndex)
 				{
 					case 0:
-						settings.AAMode = AntialiasMode.Low;
+						settings.AAMode = AntialiasMode.None;
 						break;
 
 					case 1:
-						settings.AAMode = AntialiasMode.Medium;
+						settings.AAMode = AntialiasMode.Light;
 						break;
 
 					case 2:
-						settings.AAMode = AntialiasMode.High;
+						settings.AAMode = AntialiasMode.Middle;
 						break;
 
 					case 3:
-						settings.AAMode = AntialiasMode.VeryHigh;
+						settings.AAMode = AntialiasMode.Strong;
 						break;
 				}
 
