@@ -152,6 +152,18 @@ namespace Brivelin.CyCore
 			}
 		}
 		/// <summary>
+		/// the application's own licence component; made with the class, so its licence state is read
+		/// before anything asks it
+		/// </summary>
+		internal static readonly A.TA a_ = new A.TA();
+		internal static A.TA ApplicationInformation
+		{
+			get
+			{
+				return a_;
+			}
+		}
+		/// <summary>
 		/// version
 		/// </summary>
 		/// 
@@ -1188,7 +1200,7 @@ namespace Brivelin.CyCore
 		{
 			if(s_plugInHost != null)
 			{
-				s_plugInHost.NotifyApplicationClosing(e);
+				s_plugInHost.OnApplicationClosing(e);
 			}
 		}
 		/// <summary>
@@ -1331,9 +1343,9 @@ namespace Brivelin.CyCore
 					if(s_activeDocument != activeView.Document)
 					{
 						s_activeDocument = activeView.Document;
-						docManager.OnDocumentActivated(new DocumentEventArgs(s_activeDocument));
+						docManager.FireActiveDocumentChanged(new DocumentEventArgs(s_activeDocument));
 					}
-					docManager.OnViewActivated(new ViewEventArgs(activeView));
+					docManager.FireActiveViewChanged(new ViewEventArgs(activeView));
 				}
 			}
 		}
@@ -1384,7 +1396,7 @@ namespace Brivelin.CyCore
 				// is this the last view displaying document
 				if(view.Document.VisibleViewCount == 1)
 				{
-					if(DocumentManager.QuerySaveDocument(MDIWindow, view.Document) == DialogResult.Cancel)
+					if(DocumentManager.CheckDocSave(MDIWindow, view.Document) == DialogResult.Cancel)
 					{
 						eventArgs.Cancel = true;
 						return;
@@ -1393,7 +1405,7 @@ namespace Brivelin.CyCore
 				ViewCancelEventArgs viewEventArgs = new ViewCancelEventArgs(view);
 				// Listeners of the closing event can still veto the close after the user has
 				// agreed.
-				docManager.OnViewClosing(viewEventArgs);
+				docManager.FireViewClosing(viewEventArgs);
 				if(viewEventArgs.Cancel)
 				{
 					eventArgs.Cancel = true;
@@ -1414,7 +1426,7 @@ namespace Brivelin.CyCore
 				// The view is removed before the count check, so a count of zero means this was
 				// the last visible view.
 				view.Document.RemoveView(view);
-				docManager.OnViewClosed(new ViewEventArgs(view));
+				docManager.FireViewClosed(new ViewEventArgs(view));
 				// if this was the last view, make sure to
 				// delete the document, active references are destroyed as well
 				if(view.Document.VisibleViewCount == 0)
@@ -1422,7 +1434,7 @@ namespace Brivelin.CyCore
 					// The cached active document is cleared before the document is destroyed so
 					// ActiveDocument cannot return it.
 					s_activeDocument = null;
-					docManager.DestroyDocument(view.Document);
+					docManager.FromClosingDocument(view.Document);
 				}
 			}
 		}
@@ -1437,7 +1449,7 @@ namespace Brivelin.CyCore
 			{
 				// Each document is queried in list order; the first cancel stops the loop and the
 				// remaining documents are not asked.
-				if(DocumentManager.QuerySaveDocument(MDIWindow, doc) == DialogResult.Cancel)
+				if(DocumentManager.CheckDocSave(MDIWindow, doc) == DialogResult.Cancel)
 				{
 					eventArgs.Cancel = true;
 					return;

@@ -580,7 +580,7 @@ namespace Brivelin.CyCore
                 // The document is notified before the object's own finalize step and before it is
                 // viewed, so listeners see it before it is drawn.
                 BaseObjectEventArgs args = new BaseObjectEventArgs(baseObject, BaseObjectEventDescription.ObjectDocInserted, objectDocument);
-                objectDocument.OnInserted(args);
+                objectDocument.OnDocumentBaseObjectModified(args);
 
                 baseObject.FinalizeInsert();
 
@@ -590,7 +590,7 @@ namespace Brivelin.CyCore
                     // add the object to transaction
                     if (objectDocument.DocUndoManager.CurrentEntry != null)
                     {
-                        objectDocument.DocUndoManager.AddElement(baseObject as IUndoable);
+                        objectDocument.DocUndoManager.AddElement(baseObject);
                     }
                 }
 
@@ -644,7 +644,7 @@ namespace Brivelin.CyCore
                                         // The object is recorded for undo before InitializeRemove
                                         // changes it, so the entry holds its state from before the
                                         // removal.
-                                        objectDocument.DocUndoManager.AddElement(o as IUndoable);
+                                        objectDocument.DocUndoManager.AddElement(o);
                                     }
                                 }
 
@@ -692,7 +692,7 @@ namespace Brivelin.CyCore
                     BaseObjectEventArgs args = new BaseObjectEventArgs(baseObject, BaseObjectEventDescription.ObjectDocRemoved, objectDocument);
                     // The object has already left the view and the foil when listeners hear of the
                     // removal.
-                    objectDocument.OnRemoved(args);
+                    objectDocument.OnDocumentBaseObjectModified(args);
 
                     // call virtual function on the foil.
                     baseObject.FinalizeRemove(this);                    
@@ -742,7 +742,7 @@ namespace Brivelin.CyCore
                                         // A return of false from AddElement is not acted on; the
                                         // transform goes ahead without an undo record for that
                                         // object.
-                                        bool ret = objectDocument.DocUndoManager.AddElement(o as IUndoable);
+                                        bool ret = objectDocument.DocUndoManager.AddElement(o);
                                     }
                                 }
 
@@ -831,7 +831,7 @@ namespace Brivelin.CyCore
                     }
 
                     // update object
-                    baseObject.OnGeometryModified(modArgs);
+                    baseObject.RaiseBaseObjectModified(modArgs);
                     // The geometry notice comes first, then the object's own update, then its
                     // finalize step. Only after these is it viewed again with its new geometry.
                     baseObject.UpdateModified(modArgs);
@@ -858,7 +858,7 @@ namespace Brivelin.CyCore
                     }
 
                     // The second notice tells listeners that the object is back in the views.
-                    baseObject.OnGeometryModified(updateArgs);
+                    baseObject.RaiseBaseObjectModified(updateArgs);
                 }
             }
 
@@ -901,7 +901,7 @@ namespace Brivelin.CyCore
                                 {
                                     // A false return is ignored here too; the resize goes on
                                     // without an undo record for that object.
-                                    bool ret = objectDocument.DocUndoManager.AddElement(o as IUndoable);
+                                    bool ret = objectDocument.DocUndoManager.AddElement(o);
                                 }
                             }
 
@@ -969,7 +969,7 @@ namespace Brivelin.CyCore
                                                                 resizeData);
 
                     // update object
-                    baseObject.OnGeometryModified(modArgs);
+                    baseObject.RaiseBaseObjectModified(modArgs);
                     // When no resize data was found, the object receives null as the event data.
                     baseObject.UpdateModified(modArgs);
                     baseObject.FinalizeResize();
@@ -983,7 +983,7 @@ namespace Brivelin.CyCore
                                                                 BaseObjectEventDescription.ObjectFinalizedResize,
                                                                 resizeData);
 
-                    baseObject.OnGeometryModified(updateArgs);
+                    baseObject.RaiseBaseObjectModified(updateArgs);
                 }
             }
 
@@ -1039,7 +1039,7 @@ namespace Brivelin.CyCore
                             {
                                 // Objects are recorded before the caller changes them, so undo
                                 // restores their state from before the update.
-                                objectDocument.DocUndoManager.AddElement(o as IUndoable);
+                                objectDocument.DocUndoManager.AddElement(o);
                             }
 
                             // update object views
@@ -1096,7 +1096,7 @@ namespace Brivelin.CyCore
                                                                 new IntegerObject(count));
 
                             // update object
-                            o.OnModified(modArgs);
+                            o.RaiseBaseObjectModified(modArgs);
                             // The object is told of the change before it is put back in the views,
                             // and told again after, with the finalized-update notice.
                             o.UpdateModified(modArgs);
@@ -1109,7 +1109,7 @@ namespace Brivelin.CyCore
                                                                     BaseObjectEventDescription.ObjectFinalizedUpdate,
                                                                     null);
 
-                            o.OnModified(updateArgs);
+                            o.RaiseBaseObjectModified(updateArgs);
                         }
                     }
                 }

@@ -551,7 +551,7 @@ namespace Brivelin.CyCore
                 string caption = string.Format(ResourceHelper.GetString("Brivelin.CyCore.Document.UI.13"), name);
                 string text3 = string.Format(ResourceHelper.GetString("Brivelin.CyCore.Document.UI.14"), new object[] { name, exception.Message, exception.StackTrace });
                 MessageBox.Show(text3, caption, MessageBoxButtons.OK, MessageBoxIcon.Hand);
-                Brivelin.PrilaZo.Logging.Log(this, text3, LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, text3, LoggingType.Error);
             }
         }
 
@@ -577,7 +577,7 @@ namespace Brivelin.CyCore
                 string caption = string.Format(ResourceHelper.GetString("Brivelin.CyCore.Document.UI.13"), name);
                 string text3 = string.Format(ResourceHelper.GetString("Brivelin.CyCore.Document.UI.14"), new object[] { name, exception.Message, exception.StackTrace });
                 DialogResult result = MessageBox.Show(text3, caption, MessageBoxButtons.OK, MessageBoxIcon.Hand);
-                Brivelin.PrilaZo.Logging.Log(this, text3, LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, text3, LoggingType.Error);
             }
         }
 
@@ -683,7 +683,7 @@ namespace Brivelin.CyCore
             }
             catch (System.Exception exception)
             {
-                Brivelin.PrilaZo.Logging.Log(this, exception.Message, LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, exception.Message, LoggingType.Error);
             }
             finally
             {
@@ -790,7 +790,7 @@ namespace Brivelin.CyCore
                 string caption = string.Format(ResourceHelper.GetString("Brivelin.CyCore.Document.UI.13"), name);
                 string text3 = string.Format(ResourceHelper.GetString("Brivelin.CyCore.Document.UI.14"), new object[] { name, exception.Message, exception.StackTrace });
                 DialogResult result = MessageBox.Show(text3, caption, MessageBoxButtons.OK, MessageBoxIcon.Hand);
-                Brivelin.PrilaZo.Logging.Log(this, text3, LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, text3, LoggingType.Error);
             }
         }
 
@@ -2127,7 +2127,7 @@ namespace Brivelin.CyCore
                     int num = this.selectedObjects.Add(insertingObject);
                 }
                 BaseObjectEventArgs args2 = new BaseObjectEventArgs(insertingObject, BaseObjectEventDescription.ObjectChanged, null);
-                insertingObject.OnBaseObjectModified(args2);
+                insertingObject.RaiseBaseObjectModified(args2);
                 BaseObjectEventArgs args3 = new BaseObjectEventArgs(insertingObject, BaseObjectEventDescription.ObjectUndoInserted, removingObject, true);
                 insertingObject.UpdateModified(args3);
                 insertingObject.FinalizeInsert();
@@ -2354,7 +2354,7 @@ namespace Brivelin.CyCore
             }
             catch (System.Exception exception)
             {
-                Brivelin.PrilaZo.Logging.Log(this, exception.StackTrace, LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, exception.StackTrace, LoggingType.Error);
             }
         }
 
@@ -2951,7 +2951,7 @@ namespace Brivelin.CyCore
                 }
                 BaseObjectEventDroppedMaterial material2 = new BaseObjectEventDroppedMaterial(args.dropPoint, oldMaterial, newMaterial, null, null, args.oldTextureTransform, args.newTextureTransform, true);
                 BaseObjectEventArgs args2 = new BaseObjectEventArgs(theObject, BaseObjectEventDescription.ObjectMaterialDropped, material2);
-                theObject.OnBaseObjectModified(args2);
+                theObject.RaiseBaseObjectModified(args2);
                 theObject.UpdateModified(args2);
                 this.ViewManInsert(theObject, false);
                 if (createUndoEntry)
@@ -3023,7 +3023,7 @@ namespace Brivelin.CyCore
                         material2 = new BaseObjectEventDroppedMaterial(materialData.dropPoint, material, material, null, null, materialData.newTextureTransform, materialData.oldTextureTransform, true);
                     }
                     BaseObjectEventArgs args2 = new BaseObjectEventArgs(obj, BaseObjectEventDescription.ObjectUndoMaterialDropped, material2);
-                    obj.OnBaseObjectModified(args2);
+                    obj.RaiseBaseObjectModified(args2);
                     obj.UpdateModified(args2);
                     this.ViewManInsert(obj, false);
                 }
@@ -3061,7 +3061,7 @@ namespace Brivelin.CyCore
                 }
                 BaseObjectEventDroppedMaterial material2 = new BaseObjectEventDroppedMaterial(args.dropPoint, theMaterial, null, null, null, args.oldTextureTransform, args.newTextureTransform, false);
                 BaseObjectEventArgs args2 = new BaseObjectEventArgs(theObject, BaseObjectEventDescription.ObjectMaterialDropped, material2);
-                theObject.OnBaseObjectModified(args2);
+                theObject.RaiseBaseObjectModified(args2);
                 theObject.UpdateModified(args2);
                 this.ViewManInsert(theObject, false);
                 if (createUndoEntry)
@@ -3126,7 +3126,7 @@ namespace Brivelin.CyCore
                             material2 = new BaseObjectEventDroppedMaterial(materialData.dropPoint, material, null, null, null, materialData.newTextureTransform, materialData.oldTextureTransform, false);
                         }
                         BaseObjectEventArgs args2 = new BaseObjectEventArgs(obj, BaseObjectEventDescription.ObjectUndoMaterialDropped, material2);
-                        obj.OnBaseObjectModified(args2);
+                        obj.RaiseBaseObjectModified(args2);
                         obj.UpdateModified(args2);
                     }
                 }
@@ -3579,7 +3579,7 @@ namespace Brivelin.CyCore
                 }
                 catch (System.Exception exception)
                 {
-                    Brivelin.PrilaZo.Logging.Log(this, exception.StackTrace, LoggingType.ERROR);
+                    Brivelin.PrilaZo.Logging.Log(this, exception.StackTrace, LoggingType.Error);
                 }
                 // A removed object is no longer on any foil, so the loop above never reaches it;
                 // it is told directly about its own removal.
@@ -3698,7 +3698,7 @@ namespace Brivelin.CyCore
                     }
                     catch (System.NotSupportedException exception)
                     {
-                        Brivelin.PrilaZo.Logging.Log(null, ResourceHelper.GetString("Brivelin.CygnutilException"), exception.Message, LoggingType.ERROR);
+                        Brivelin.PrilaZo.Logging.Log(null, ResourceHelper.GetString("Brivelin.CygnutilException"), exception.Message, LoggingType.Error);
                         return;
                     }
                     finally
@@ -3725,7 +3725,7 @@ namespace Brivelin.CyCore
                 }
                 catch (System.NotSupportedException exception2)
                 {
-                    Brivelin.PrilaZo.Logging.Log(null, ResourceHelper.GetString("Brivelin.CygnutilException"), exception2.Message, LoggingType.ERROR);
+                    Brivelin.PrilaZo.Logging.Log(null, ResourceHelper.GetString("Brivelin.CygnutilException"), exception2.Message, LoggingType.Error);
                 }
                 finally
                 {
@@ -3752,7 +3752,7 @@ namespace Brivelin.CyCore
                 BFoil foil = baseObject as BFoil;
                 if (foil == null)
                 {
-                    Brivelin.PrilaZo.Logging.Log(this, "Both baseObject and its Foil are NULL.", LoggingType.WARNING);
+                    Brivelin.PrilaZo.Logging.Log(this, "Both baseObject and its Foil are NULL.", LoggingType.Warning);
                 }
                 else
                 {

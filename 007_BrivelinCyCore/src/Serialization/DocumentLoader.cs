@@ -14,6 +14,7 @@ namespace Brivelin.CyCore.Serialization
 	using Brivelin.MeltaBex.Files;
 	using Brivelin.MeltaBex.Public;
 	using Brivelin.CyCore.Collections;
+	using ResourceHelper = Brivelin.CyCore.ResourceHelper;
 
 	/// <summary>
 	/// Documentloader
@@ -684,7 +685,7 @@ namespace Brivelin.CyCore.Serialization
 			}
 			catch (SerializationException se)
 			{
-				if (GlobalConfig.LoggingLevel == LoggingLevelType.all)
+				if (GlobalConfig.LoggingLevel == LoggingLevelType.Verbose)
 				{
 					Logging.Log(this, "CygDocLoader::ReadBFoilChunk", se, LoggingType.Error);
 				}
@@ -754,7 +755,7 @@ namespace Brivelin.CyCore.Serialization
 			}
 			catch (SerializationException se)
 			{
-				if (GlobalConfig.LoggingLevel == LoggingLevelType.all)
+				if (GlobalConfig.LoggingLevel == LoggingLevelType.Verbose)
 				{
 					Logging.Log(this, String.Format(@"Failed to deserialize baseobject '{0}'", typeString), se, LoggingType.Error);
 				}

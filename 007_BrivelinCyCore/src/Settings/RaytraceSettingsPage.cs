@@ -35,7 +35,7 @@ namespace Brivelin.CyCore.Settings
 			// Setting control values fires change handlers that can call back into this method;
 			// the flag turns those nested calls into no-ops.
 			if (updatingDialogData)
-				return UpdateDialogDataResult.Equal;
+				return UpdateDialogDataResult.NoOperation;
 
 			updatingDialogData = true;
 
@@ -47,7 +47,7 @@ namespace Brivelin.CyCore.Settings
 				// return Equal.
 				updatingDialogData = false;
 
-				return UpdateDialogDataResult.Unchanged;
+				return UpdateDialogDataResult.DataInvalid;
 			}
 
 			UpdateDialogDataResult result;
@@ -58,19 +58,19 @@ namespace Brivelin.CyCore.Settings
 				// High, VeryHigh. A mode not listed leaves the current selection.
 				switch (settings.AAMode)
 				{
-					case AntialiasMode.Low:
+					case AntialiasMode.None:
 						antialiasComboBox.SelectedIndex = 0;
 						break;
 
-					case AntialiasMode.Medium:
+					case AntialiasMode.Light:
 						antialiasComboBox.SelectedIndex = 1;
 						break;
 
-					case AntialiasMode.High:
+					case AntialiasMode.Middle:
 						antialiasComboBox.SelectedIndex = 2;
 						break;
 
-					case AntialiasMode.VeryHigh:
+					case AntialiasMode.Strong:
 						antialiasComboBox.SelectedIndex = 3;
 						break;
 				}
@@ -124,7 +124,7 @@ namespace Brivelin.CyCore.Settings
 
 				// Loading controls from data reports NoUpdate; only the write-back direction
 				// reports Changed.
-				result = UpdateDialogDataResult.NoUpdate;
+				result = UpdateDialogDataResult.DialogUpdated;
 			}
 			else
 			{
@@ -133,19 +133,19 @@ namespace Brivelin.CyCore.Settings
 				switch (antialiasComboBox.SelectedIndex)
 				{
 					case 0:
-						settings.AAMode = AntialiasMode.Low;
+						settings.AAMode = AntialiasMode.None;
 						break;
 
 					case 1:
-						settings.AAMode = AntialiasMode.Medium;
+						settings.AAMode = AntialiasMode.Light;
 						break;
 
 					case 2:
-						settings.AAMode = AntialiasMode.High;
+						settings.AAMode = AntialiasMode.Middle;
 						break;
 
 					case 3:
-						settings.AAMode = AntialiasMode.VeryHigh;
+						settings.AAMode = AntialiasMode.Strong;
 						break;
 				}
 
@@ -196,7 +196,7 @@ namespace Brivelin.CyCore.Settings
 				settings.ShadowSamples = (int)shadowSamplesEditor.Value;
 				settings.OverrideShadowSettings = overrideShadowsCheckEditor.Checked;
 
-				result = UpdateDialogDataResult.Changed;
+				result = UpdateDialogDataResult.DataValidated;
 			}
 
 			// Runs after both directions so enabled states always follow the check boxes just
@@ -340,7 +340,7 @@ namespace Brivelin.CyCore.Settings
 			environmentIntensityEditor.MinValue = 0.01;
 			environmentIntensityEditor.Name = A.UA.L(44928);
 			environmentIntensityEditor.Value = 5.0;
-			environmentIntensityEditor.ValueType = NumericValueType.Double;
+			environmentIntensityEditor.ValueType = NumericValueType.Common;
 
 			resources.ApplyResources(environmentLightingCheckBox, A.UA.L(44991));
 			environmentLightingCheckBox.Name = A.UA.L(44991);
@@ -366,7 +366,7 @@ namespace Brivelin.CyCore.Settings
 			occlusionIntensityEditor.MinValue = 0.01;
 			occlusionIntensityEditor.Name = A.UA.L(45199);
 			occlusionIntensityEditor.Value = 5.0;
-			occlusionIntensityEditor.ValueType = NumericValueType.Double;
+			occlusionIntensityEditor.ValueType = NumericValueType.Common;
 
 			resources.ApplyResources(ambientOcclusionCheckBox, A.UA.L(45256));
 			ambientOcclusionCheckBox.Name = A.UA.L(45256);

@@ -59,16 +59,16 @@ namespace Brivelin.CyCore.Settings
         {
             if (this.updatingDialogData)
             {
-                return UpdateDialogDataResult.Successful;
+                return UpdateDialogDataResult.NoOperation;
             }
             this.updatingDialogData = true;
             Snap3dSettings data = this.Data as Snap3dSettings;
             if (data == null)
             {
                 this.updatingDialogData = false;
-                return UpdateDialogDataResult.NotSuccessful;
+                return UpdateDialogDataResult.DataInvalid;
             }
-            UpdateDialogDataResult successful = UpdateDialogDataResult.Successful;
+            UpdateDialogDataResult successful = UpdateDialogDataResult.NoOperation;
             if (!updateDialogData)
             {
                 this.checkSnapPointsVisible.Checked = data.SnapPointsVisible;
@@ -77,7 +77,7 @@ namespace Brivelin.CyCore.Settings
                 this.colorHighlight.Color = data.SnapPointHighlightColor;
                 this.numericTransparency.Value = data.SnapPointTransparency;
                 this.checkShowMeasurements.Checked = data.ShowMeasurements;
-                successful = UpdateDialogDataResult.UpdatedFromDateModule;
+                successful = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -87,7 +87,7 @@ namespace Brivelin.CyCore.Settings
                 data.SnapPointHighlightColor = this.colorHighlight.Color;
                 data.SnapPointTransparency = this.numericTransparency.Value;
                 data.ShowMeasurements = this.checkShowMeasurements.Checked;
-                successful = UpdateDialogDataResult.UpdateSuccessful;
+                successful = UpdateDialogDataResult.DataValidated;
             }
             this.UpdateControlStates();
             this.updatingDialogData = false;
@@ -232,7 +232,7 @@ namespace Brivelin.CyCore.Settings
             this.numericTransparency.Size = (Size)manager.GetObject("numericTransparency.Size");
             this.numericTransparency.TabIndex = (int)manager.GetObject("numericTransparency.TabIndex");
             this.numericTransparency.Value = 1d;
-            this.numericTransparency.ValueType = NumericValueType.Percent;
+            this.numericTransparency.ValueType = NumericValueType.Percentage;
             this.numericTransparency.Visible = (bool)manager.GetObject("numericTransparency.Visible");
 
             this.numericRadius.AccessibleDescription = manager.GetString("numericRadius.AccessibleDescription");

@@ -229,12 +229,12 @@ public class ViewSettings : BaseProperties, ICyDialogPageProvider, ICyDialogDefa
 	{
 		DisplayMode = viewMap.DisplayMode;
 		BackgroundMode = viewMap.BackgroundMode;
-		viewMap.BackgroundColor.CopyValuesTo(ref backgroundColor);
+		viewMap.BackgroundColor.CopyValuesTo(out backgroundColor);
 		BackgroundImage = viewMap.BackgroundImageFileName;
-		viewMap.BackgroundTopColor.CopyValuesTo(ref topColor);
-		viewMap.BackgroundHighColor.CopyValuesTo(ref highColor);
-		viewMap.BackgroundLowColor.CopyValuesTo(ref lowColor);
-		viewMap.BackgroundBottomColor.CopyValuesTo(ref bottomColor);
+		viewMap.BackgroundTopColor.CopyValuesTo(out topColor);
+		viewMap.BackgroundHighColor.CopyValuesTo(out highColor);
+		viewMap.BackgroundLowColor.CopyValuesTo(out lowColor);
+		viewMap.BackgroundBottomColor.CopyValuesTo(out bottomColor);
 	}
 
 	internal static string GetAbsoluteFilePath(string file)
@@ -369,42 +369,42 @@ public class ViewSettings : BaseProperties, ICyDialogPageProvider, ICyDialogDefa
 		}
 		// Options are created when missing; only the PersistChanges result tells whether saving
 		// worked.
-		CyConfigOption cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_DisplayMode", createIfMissing: true];
+		CyConfigOption cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_DisplayMode", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = displayMode;
 		}
-		cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_BackgroundMode", createIfMissing: true];
+		cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_BackgroundMode", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = backgroundMode;
 		}
-		cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_BackgroundColor", createIfMissing: true];
+		cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_BackgroundColor", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = backgroundColor;
 		}
-		cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_BackgroundImage", createIfMissing: true];
+		cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_BackgroundImage", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = backgroundImage;
 		}
-		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_TopColor", createIfMissing: true];
+		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_TopColor", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = topColor;
 		}
-		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_HighColor", createIfMissing: true];
+		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_HighColor", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = highColor;
 		}
-		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_LowColor", createIfMissing: true];
+		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_LowColor", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = lowColor;
 		}
-		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_BottomColor", createIfMissing: true];
+		cyConfigOption = configCategory.Options["cyBase_Settings_ViewSettings_BottomColor", createIfNotFound: true];
 		if (cyConfigOption != null)
 		{
 			cyConfigOption.Value = bottomColor;
@@ -532,14 +532,14 @@ public class ViewSettingsPage : CyUserDialogPage
 		// that re-entry from overwriting data halfway through.
 		if (updatingDialogData)
 		{
-			return UpdateDialogDataResult.UpdatedNothing;
+			return UpdateDialogDataResult.NoOperation;
 		}
 		updatingDialogData = true;
 		// The flag must be cleared on this early exit too, or every later update would be skipped.
 		if (!(base.Data is ViewSettings viewSettings))
 		{
 			updatingDialogData = false;
-			return UpdateDialogDataResult.Error;
+			return UpdateDialogDataResult.DataInvalid;
 		}
 		UpdateDialogDataResult result;
 		if (!updateDialogData)
@@ -556,7 +556,7 @@ public class ViewSettingsPage : CyUserDialogPage
 			topRightColorColorSelector.Color = viewSettings.HighColor;
 			bottomLeftColorColorSelector.Color = viewSettings.LowColor;
 			bottomRightColorColorSelector.Color = viewSettings.BottomColor;
-			result = UpdateDialogDataResult.UpdatedControls;
+			result = UpdateDialogDataResult.DialogUpdated;
 		}
 		else
 		{
@@ -570,7 +570,7 @@ public class ViewSettingsPage : CyUserDialogPage
 			viewSettings.HighColor = topRightColorColorSelector.Color;
 			viewSettings.LowColor = bottomLeftColorColorSelector.Color;
 			viewSettings.BottomColor = bottomRightColorColorSelector.Color;
-			result = UpdateDialogDataResult.UpdatedData;
+			result = UpdateDialogDataResult.DataValidated;
 		}
 		// Runs after both directions, so enabled states always follow the option set's current
 		// value.

@@ -69,7 +69,7 @@ namespace Brivelin.CyCore.Settings
             // back into this method while a transfer is running.
             if (updatingDialogData)
             {
-                return CyGUIBase.UpdateDialogDataResult.None;
+                return CyGUIBase.UpdateDialogDataResult.NoOperation;
             }
 
             updatingDialogData = true;
@@ -81,7 +81,7 @@ namespace Brivelin.CyCore.Settings
             if (settings == null)
             {
                 updatingDialogData = false;
-                return CyGUIBase.UpdateDialogDataResult.Failed;
+                return CyGUIBase.UpdateDialogDataResult.DataInvalid;
             }
 
             CyGUIBase.UpdateDialogDataResult result;
@@ -99,7 +99,7 @@ namespace Brivelin.CyCore.Settings
                 rotationSpeedEditor.Value = settings.RotationSpeed;
                 shiftSpeedupFactorEditor.Value = settings.ShiftSpeedupFactor;
 
-                result = CyGUIBase.UpdateDialogDataResult.ValueChanged;
+                result = CyGUIBase.UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -111,7 +111,7 @@ namespace Brivelin.CyCore.Settings
                 settings.RotationSpeed = rotationSpeedEditor.Value;
                 settings.ShiftSpeedupFactor = shiftSpeedupFactorEditor.Value;
 
-                result = CyGUIBase.UpdateDialogDataResult.Success;
+                result = CyGUIBase.UpdateDialogDataResult.DataValidated;
             }
 
             // Not reached if a setter throws, and every later call would then return None.
@@ -228,7 +228,7 @@ namespace Brivelin.CyCore.Settings
             this.eyeHeightEditor.MinValue = 0.05;
             this.eyeHeightEditor.Name = "eyeHeightEditor";
             this.eyeHeightEditor.Value = 1.7;
-            this.eyeHeightEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Meter;
+            this.eyeHeightEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // label12
             // 
@@ -244,7 +244,7 @@ namespace Brivelin.CyCore.Settings
             this.shiftSpeedupFactorEditor.MinValue = 0.1;
             this.shiftSpeedupFactorEditor.Name = "shiftSpeedupFactorEditor";
             this.shiftSpeedupFactorEditor.Value = 1;
-            this.shiftSpeedupFactorEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Count;
+            this.shiftSpeedupFactorEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             // 
             // label11
             // 
@@ -260,7 +260,7 @@ namespace Brivelin.CyCore.Settings
             this.rotationSensitivityEditor.MinValue = 0.1;
             this.rotationSensitivityEditor.Name = "rotationSensitivityEditor";
             this.rotationSensitivityEditor.Value = 1;
-            this.rotationSensitivityEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Count;
+            this.rotationSensitivityEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             // 
             // label10
             // 
@@ -282,7 +282,7 @@ namespace Brivelin.CyCore.Settings
             this.rotationSpeedEditor.MinValue = 0.05;
             this.rotationSpeedEditor.Name = "rotationSpeedEditor";
             this.rotationSpeedEditor.Value = 0.75;
-            this.rotationSpeedEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Degree60th;
+            this.rotationSpeedEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Angle;
             // 
             // label9
             // 
@@ -299,7 +299,7 @@ namespace Brivelin.CyCore.Settings
             this.elevationPerPixelEditor.MinValue = 0.05;
             this.elevationPerPixelEditor.Name = "elevationPerPixelEditor";
             this.elevationPerPixelEditor.Value = 0.1;
-            this.elevationPerPixelEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Meter;
+            this.elevationPerPixelEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // label8
             // 
@@ -321,7 +321,7 @@ namespace Brivelin.CyCore.Settings
             this.movementSpeedEditor.MinValue = 0.05;
             this.movementSpeedEditor.Name = "movementSpeedEditor";
             this.movementSpeedEditor.Value = 2.5;
-            this.movementSpeedEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Meter;
+            this.movementSpeedEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // label3
             // 

@@ -104,12 +104,12 @@ public class View2DPropertiesPage :
     // changes can raise change events that lead back here.
     if (updatingDialogData)
     {
-      return UpdateDialogDataResult.Recursive;
+      return UpdateDialogDataResult.NoOperation;
     }
     View2DProperties      props = base.Data as View2DProperties;
     if (props == null)
     {
-      return UpdateDialogDataResult.NoData;
+      return UpdateDialogDataResult.DataInvalid;
     }
 
     updatingDialogData  = true;
@@ -157,7 +157,7 @@ public class View2DPropertiesPage :
         props.ApplyClipFillPropsGenerally
                                     = _SameAdjustments.Checked;
       }
-      retVal  = UpdateDialogDataResult.OK;
+      retVal  = UpdateDialogDataResult.DataValidated;
     }
     else
     {
@@ -196,7 +196,7 @@ public class View2DPropertiesPage :
         _filPropPrev.FillProperties = props.ClipFillProps;
         _SameAdjustments.Checked    = props.ApplyClipFillPropsGenerally;
       }
-      retVal  = UpdateDialogDataResult.DataCopied;
+      retVal  = UpdateDialogDataResult.DialogUpdated;
     }
 
     // This runs after both directions so the preset list and the free value editor are never
@@ -322,14 +322,14 @@ public class View2DPropertiesPage :
     _SameAdjustments.CheckedChanged += new System.EventHandler(_OnClipFillPropsApplyGenerally);
     resources.ApplyResources(_SectionlineLabel1, "_SectionlineLabel1");
     _SectionlineLabel1.Name = "_SectionlineLabel1";
-    ((System.Windows.Forms.Control) (_filPropPrev)).Cursor = Cursors.Hand;
+    ((System.Windows.Forms.Control) (_filPropPrev)).Cursor = System.Windows.Forms.Cursors.Hand;
     _filPropPrev.FillProperties = null;
     resources.ApplyResources(_filPropPrev, "_filPropPrev");
     ((System.Windows.Forms.Control) (_filPropPrev)).Name = "_filPropPrev";
     _filPropPrev.PropertiesChanged += new PropertiesChangedEventHandler(_OnFillChanged);
     resources.ApplyResources(_SectionlineLabel, "_SectionlineLabel");
     _SectionlineLabel.Name = "_SectionlineLabel";
-    ((System.Windows.Forms.Control) (_linePropPrev)).Cursor = Cursors.Hand;
+    ((System.Windows.Forms.Control) (_linePropPrev)).Cursor = System.Windows.Forms.Cursors.Hand;
     resources.ApplyResources(_linePropPrev, "_linePropPrev");
     ((System.Windows.Forms.Control) (_linePropPrev)).Name = "_linePropPrev";
     _linePropPrev.PropertiesChanged += new PropertiesChangedEventHandler(_OnLineChanged);
