@@ -324,14 +324,14 @@ namespace Brivelin.CyCore.Measurement
       {
         // The representation and lines are removed before RecreateMeasure changes the points, so
         // the old geometry is removed while it still matches the stored lines.
-        this.Document.ViewManRemove(this);
+        this.Document.ViewManRemove(this, false);
         this.RemoveLines(Document.UndoMode.None);
 
         this.RecreateMeasure();
 
         this.InsertLines(Document.UndoMode.None);
         
-        this.Document.ViewManInsert(this);
+        this.Document.ViewManInsert(this, false);
         this.FireBaseObjectModifiedEvent(BaseObjectEventDescription.ObjectChanged, null, true);
       }
       finally
@@ -1596,13 +1596,13 @@ namespace Brivelin.CyCore.Measurement
               {
                 if (this.Foil != null)
                 {
-                  this.Document.ViewManRemove(this);
+                  this.Document.ViewManRemove(this, false);
                   this.RemoveLines(Document.UndoMode.None);
 
                   this.RecreateMeasure();
 
                   this.InsertLines(Document.UndoMode.None);
-                  this.Document.ViewManInsert(this);
+                  this.Document.ViewManInsert(this, false);
                 }
               }
               break;
@@ -1637,11 +1637,11 @@ namespace Brivelin.CyCore.Measurement
               {
                 if (this.Foil != null)
                 {
-                  this.Document.ViewManRemove(this);
+                  this.Document.ViewManRemove(this, false);
                   this.RemoveLines(Document.UndoMode.None);
                   this.CreateLines();
                   this.InsertLines(Document.UndoMode.None);
-                  this.Document.ViewManInsert(this);
+                  this.Document.ViewManInsert(this, false);
                 }
               }
               break;
@@ -1659,11 +1659,11 @@ namespace Brivelin.CyCore.Measurement
               {
                 if (this.Foil != null)
                 {
-                  this.Document.ViewManRemove(this);
+                  this.Document.ViewManRemove(this, false);
                   this.RemoveLines(Document.UndoMode.None);
                   this.CreateLines();
                   this.InsertLines(Document.UndoMode.None);
-                  this.Document.ViewManInsert(this);
+                  this.Document.ViewManInsert(this, false);
                 }
               }
               break;

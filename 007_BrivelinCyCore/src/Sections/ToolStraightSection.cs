@@ -127,8 +127,8 @@ namespace Brivelin.CyCore.Sections
 					TextProperties textProperties = new TextProperties(typeof(BSectionText), 0);
 					textProperties.ReadDefaults(new CyDialogDefaultsEventArgs(textProperties, false));
 
-					BSectionText sectionStart = new BSectionText(topView.Document, section, topView, textProperties, TopViewMarkers.SectionPos.Start);
-					BSectionText sectionEnd   = new BSectionText(topView.Document, section, topView, textProperties, TopViewMarkers.SectionPos.End);
+					BSectionText sectionStart = new BSectionText(topView.Document, section, topView, textProperties, 0);
+					BSectionText sectionEnd   = new BSectionText(topView.Document, section, topView, textProperties, 1);
 
 					// Both markers are built before the insert; only the section itself is passed
 					// in.
