@@ -2,7 +2,7 @@
 // answers with the "no dongle" error.
 namespace Start.Hardlock_Matrix_API
 {
-    public static class Matrix32
+    public class Matrix32
     {
         /// <summary>The API's error code for "no dongle found".</summary>
         public const short NoDongle = -1;
