@@ -36,7 +36,11 @@ namespace Brivelin.CyGUI.Base
         /// <summary>
         /// Dialog is closed
         /// </summary>
-        FinishingDialog
+        FinishingDialog,
+        /// <summary>
+        /// Page reset to its data
+        /// </summary>
+        PageReset
     };
 
 }

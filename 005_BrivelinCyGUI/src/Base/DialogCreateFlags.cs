@@ -18,6 +18,10 @@ namespace Brivelin.CyGUI.Base
         PresetSaveButton   = 0x40,
         SizableArrow       = 0x100, 
         Preview3DButton    = 0x200,
-        OptionsButton	   = 0x400
+        OptionsButton	   = 0x400,
+        TitleBar           = 0x800,
+        ShowInitially      = 0x1000,
+        AutoInitialize     = 0x2000,
+        IsNonModalDialog   = 0x4000
     };
 }

@@ -10,6 +10,7 @@ namespace Brivelin.CyGUI.Base
         SelectedPageDataObject,
         SelectedPageDataParent,
         AllPages,
-        EachDataObjectOnce
+        EachDataObjectOnce,
+        None
 	}
 }

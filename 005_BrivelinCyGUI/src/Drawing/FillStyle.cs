@@ -11,6 +11,7 @@ namespace Brivelin.CyGUI.Drawing
         Hatch,
         LinearGradient,
         PathGradient,
-        CustomHatch
+        CustomHatch,
+        SecondColor
 	}
 }

@@ -10,6 +10,7 @@ namespace Brivelin.CyGUI.Drawing
         Filled,
         DIN_128_21,
         CustomTemplate,
-        CustomTemplateExcursion
+        CustomTemplateExcursion,
+        EndArrow1
 	}
 }

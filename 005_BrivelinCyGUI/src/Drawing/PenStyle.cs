@@ -44,6 +44,7 @@ namespace Brivelin.CyGUI.Drawing
         ISO128_09=ISO128_Begin+9,
         ISO128_End = 29,
 
-        CustomTemplate =100
+        CustomTemplate =100,
+        Solid05ArrowType37
 	}
 }

@@ -56,9 +56,9 @@ namespace Brivelin.CyCore.Graphics3D
         public override IList PreparePageDialog(CyDialogPageArgs args)
         {
             args.PageDialog.Text = ResourceHelper.GetString("materials");
-            args.PageDialog.DataEventHandling = PageEventHandlingType.UseNoDataEvents;
-            args.PageDialog.DefaultsEventHandling = PageEventHandlingType.UseNoDefaultsEvents;
-            args.PageDialog.PreviewEventHandling = PageEventHandlingType.UseNoPreviewEvents;
+            args.PageDialog.DataEventHandling = PageEventHandlingType.None;
+            args.PageDialog.DefaultsEventHandling = PageEventHandlingType.None;
+            args.PageDialog.PreviewEventHandling = PageEventHandlingType.None;
             return base.PreparePageDialog(args);
         }
         public override bool ApplyDataToObject(IList dataObjects, CyDialogChangeEventArgs eventArgs)

@@ -8,5 +8,6 @@ namespace Brivelin.CyCore.Measurement
 		Top,
 		Bottom,
 		Middle,
+		Left,
 	}
 }
