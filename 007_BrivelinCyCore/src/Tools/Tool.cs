@@ -43,6 +43,7 @@ namespace Brivelin.CyCore.Tools
       protected ToolOptionsControl optionsControl;
       protected object resultingObject;
       protected bool restrictToStartViewMap;
+      public bool buttonRestrictActionPoint = true;
       protected ToolFlags flags;
       readonly GuidCollList tempHowButtonGuids;
       System.Windows.Forms.Cursor cursorDefault;
@@ -317,6 +318,14 @@ namespace Brivelin.CyCore.Tools
          get
          {
             return toggleIndex;
+         }
+      }
+
+      public bool IsInputModeToggled
+      {
+         get
+         {
+            return toggleIndex != 0;
          }
       }
 
@@ -1083,6 +1092,14 @@ namespace Brivelin.CyCore.Tools
          // start the process of point transfer from the previously specified transfer point
          currentPoint = currentTransferPoint;
          return TransferPoint(currentTransferPoint);
+      }
+
+      /// <summary>
+      /// Starts a new transfer point, so the next typed point does not change the one just transferred.
+      /// </summary>
+      public virtual void RestartPoint()
+      {
+         currentTransferPoint = new Vector3(currentPoint);
       }
 
       /// <summary>

@@ -216,6 +216,17 @@ namespace Brivelin.CyCore.Tools
 			get { return _baseAxis; }
 		}
 
+		public enum RotateState
+		{
+			SelectingCenterOfRotation,
+			SelectingAngle
+		}
+
+		public RotateState State
+		{
+			get { return _startPoint == null ? RotateState.SelectingCenterOfRotation : RotateState.SelectingAngle; }
+		}
+
 		public Vector3 StartPoint
 		{
 			get { return _startPoint; }

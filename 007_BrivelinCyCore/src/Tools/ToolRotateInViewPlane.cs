@@ -299,6 +299,17 @@ namespace Brivelin.CyCore.Tools
 			get { return _baseAxis2D; }
 		}
 
+		public enum RotateInViewPlaneState
+		{
+			SelectingCenterOfRotation,
+			SelectingAngle
+		}
+
+		public RotateInViewPlaneState State
+		{
+			get { return _startPoint2D == null ? RotateInViewPlaneState.SelectingCenterOfRotation : RotateInViewPlaneState.SelectingAngle; }
+		}
+
 		public Vector2 StartPoint2D
 		{
 			get { return _startPoint2D; }
