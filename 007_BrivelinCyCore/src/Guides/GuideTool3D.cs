@@ -33,6 +33,9 @@ namespace Brivelin.CyCore.Guides
 		internal List<Line3>			snapHiddenWCLines	= new List<Line3>();
 		internal Triangle3List			snapHiddenTriangles	= new Triangle3List();
 
+		// Outline lines of the snapped face, drawn by the cursor.
+		internal List<Line3> TriangleShapes { get { return snapHiddenWCLines; } }
+
 		#endregion
 
 		#region Construction ...
@@ -169,7 +172,7 @@ namespace Brivelin.CyCore.Guides
 							
 							try
 							{
-								snapHiddenTriangles = CursorGuide3D.GetHiddenLineCandidates(this, refPoint);
+								snapHiddenTriangles = CursorGuide3D.GetSnapFaceTriangles(this, refPoint);
 
 								snapHiddenWCLines = new List<Line3>();
 								TriangleNeighbours.FindNeighbours( snapHiddenTriangles );

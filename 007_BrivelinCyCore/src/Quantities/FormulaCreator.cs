@@ -141,7 +141,7 @@ namespace Brivelin.CyCore.Quantities
         public static LengthResult CreateLengthResult(Poly3 polygon)
         {
             LengthResult result = new LengthResult(polygon);
-            result.SetFormulas(settingsHolder.FormulaSettings);
+            result.BuildFormula(settingsHolder.FormulaSettings);
 
             return result;
         }
@@ -154,7 +154,7 @@ namespace Brivelin.CyCore.Quantities
         public static LengthResult CreateLengthResult(Poly3List polygons)
         {
             LengthResult result = new LengthResult(polygons);
-            result.SetFormulas(settingsHolder.FormulaSettings);
+            result.BuildFormula(settingsHolder.FormulaSettings);
 
             return result;
         }
@@ -173,7 +173,7 @@ namespace Brivelin.CyCore.Quantities
             }
 
             VolumeResult result = new VolumeResult(solid, true);
-            result.SetFormulas(settingsHolder.FormulaSettings);
+            result.BuildFormula(settingsHolder.FormulaSettings);
 
             return result;
         }
