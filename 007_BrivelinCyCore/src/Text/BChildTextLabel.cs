@@ -31,7 +31,7 @@ namespace Brivelin.CyCore.Text
 
         public BChildTextLabel(Document doc, BaseObject parentObject, IView view, bool viewSpecific,
             TextProperties properties, ChildTextLabelProperties labelProperties, Vector3 pos)
-            : base(doc, parentObject, view, viewSpecific, properties, true, null)
+            : base(doc, parentObject, view, viewSpecific, properties, true, null, 0, 0)
         {
             // The label keeps its own anchor polygon, seeded with a copy of pos. Parent events
             // then move this polygon, so the label follows the object.
@@ -286,6 +286,11 @@ namespace Brivelin.CyCore.Text
         /// gives "P1: Pump". With item text hidden the result is just "Pump". An empty description
         /// leaves "P1: ". Missing properties leave the text unchanged.
         /// </summary>
+        private void UpdateChildTextLabel()
+        {
+            UpdateChildTextLabel(this.Parent, this.TextLabelProps, this.TextProps);
+        }
+
         internal static void UpdateChildTextLabel(BaseObject baseObj, ChildTextLabelProperties labelProps, TextProperties textProps)
         {
             // Cast to IItemTextProvider

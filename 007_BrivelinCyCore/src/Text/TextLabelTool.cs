@@ -196,7 +196,7 @@ namespace Brivelin.CyCore.Text
 					{
 						// cursor is updated, because the size of the text label is based
 						// upon the aggregated or found child label.
-						BChildTextLabel.UpdateTextLabel(foundObject, TextLabelProps, TextProps);
+						BChildTextLabel.UpdateChildTextLabel(foundObject, TextLabelProps, TextProps);
 						CursorTextLabel cursor = this.cursor as CursorTextLabel;
 						if (cursor != null)
 						{
