@@ -195,6 +195,12 @@ namespace Brivelin.CyCore.V2D
 
         #region Tools
 
+        public void SetEndPoints(Vector2 p1, Vector2 p2)
+        {
+            line.p1 = p1;
+            line.p2 = p2;
+        }
+
         public void CreateLinePoints(ViewMap2D viewMap, out Point[] points)
         {
             if (viewMap == null)

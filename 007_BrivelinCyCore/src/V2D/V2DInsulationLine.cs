@@ -305,7 +305,7 @@ namespace Brivelin.CyCore.V2D
 
                 // Works out the device rectangle covering the polygon box. Returns false when no
                 // bitmap should be made, for example when the box is off screen.
-                if (!V2DPolygon.CalcBitmapSizeAndOffsetPoint(viewMap, graphics, bbx, out r, out loffset))
+                if (!V2DPolygon.TryCalculatingIntersectionOfBBox2AndVisibleClipBounds(viewMap, graphics, bbx, out r, out loffset))
                     return null;
 
                 if (r.Width == 0 || r.Height == 0)
