@@ -471,9 +471,9 @@ namespace Brivelin.CyCore.Tools
         ViewMapGeo viewMapGeo = toolChooseObj.CurrentViewMap as ViewMapGeo;
         if (null != viewMapGeo)
         {
-          BaseObject objectUnderCursor = toolChooseObj.ToolChooseObjectExtentsCurrentObject;
+          BaseObject objectUnderCursor = toolChooseObj.CurrentObject;
           BaseObject newObjectUnderCursor = viewMapGeo.ObjectUnderCursor(point, toolChooseObj.DetectionArgs) as BaseObject;
-          toolChooseObj.ToolChooseObjectExtentsCurrentObject = newObjectUnderCursor;
+          toolChooseObj.CurrentObject = newObjectUnderCursor;
           // True only when the object under the cursor differs from the one recorded before.
           return objectUnderCursor != newObjectUnderCursor;
         }

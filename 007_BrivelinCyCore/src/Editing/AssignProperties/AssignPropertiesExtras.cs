@@ -135,7 +135,7 @@ namespace Brivelin.CyCore.Editing.AssignProperties
 						// In a 2D graphics view the foil shown in that view is used in place of
 						// the application's active foil.
 						BFoil foil = Application.ActiveFoil;
-						var topView = Application.ActiveViewMan as ViewManGraphics;
+						var topView = Application.ActiveViewMan as ViewManTopView;
 						if(null != topView) {
 							var viewMap = Application.ActiveViewMap as ViewMap2D;
 							if(null != viewMap)
