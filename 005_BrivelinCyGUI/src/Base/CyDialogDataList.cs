@@ -43,6 +43,19 @@ namespace Brivelin.CyGUI.Base
 		public void Remove(CyDialogData value) { base.Remove(value); }
 		public void CopyTo(CyDialogData[] array, int arrayIndex) { base.CopyTo(array, arrayIndex); }
 
+		/// <summary>
+		/// The first data object that is of the given type or derives from it, or null.
+		/// </summary>
+		public CyDialogData GetTypedObject(Type type)
+		{
+			foreach (object item in (ArrayList)this)
+			{
+				if (type.IsInstanceOfType(item))
+					return (CyDialogData)item;
+			}
+			return null;
+		}
+
 		public new ICyDialogDataEnumerator GetEnumerator()
 		{
 			return new Enumerator(this);
