@@ -53,7 +53,7 @@ namespace Brivelin.CyCore.Graphics2D
 			// The view name prefix is removed so the title and default file name show only the
 			// name.
 			string viewName = view.ViewName.Replace("<View> ", "");
-			props.CustomizeText(RenderSettings.PropertyPageLocale.FileTitle, viewName);
+			props.CustomizeText(0, viewName);
 
 			string userPath = 
 				IOManager.IORegistry[CyFileType.Image].DefaultPaths.GetUserPath();

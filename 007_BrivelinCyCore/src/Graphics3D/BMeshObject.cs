@@ -933,7 +933,7 @@ namespace Brivelin.CyCore.Graphics3D
 			{
 				if (sc.CurrentWriter is DocumentWriter)
 				{
-					FileEmbeddingType embeddingType = (FileEmbeddingType)(((DocumentWriter)sc.CurrentWriter).WriterOptions[CyCoreDefs.DocumentWriterOptions.ObjectEmbedding]);
+					FileEmbeddingType embeddingType = (FileEmbeddingType)(((DocumentWriter)sc.CurrentWriter).WriterOptions[A.UA.L(29571)]);
 
 					if (embeddingType == FileEmbeddingType.Always)
 					{
