@@ -212,6 +212,14 @@ namespace Brivelin.CyCore
         }
         
         /// <summary>
+        /// After loading: the layer counts as unchanged.
+        /// </summary>
+        internal void ResetChangedProperties(object properties)
+        {
+            isModified = false;
+        }
+
+        /// <summary>
         /// If <see langword="true"/> the content of the entire object foil has been modified
         /// and has not been saved to disk since its last modification. This may be reset to 
         /// <see langword="false"/> at any time. Changes that can be detected include adding

@@ -221,10 +221,10 @@ namespace Brivelin.CyCore
 		{
 			switch (nameCase)
 			{
-				case TypeNameCase.Upper:
+				case TypeNameCase.UpperCase:
 					return ResourceHelper.GetString("GridRect");
-				case TypeNameCase.Lower:
-				case TypeNameCase.AsIs:
+				case TypeNameCase.LowerCase:
+				case TypeNameCase.Standard:
 				default:
 					return base.GetTypeName(nameCase);
 			}

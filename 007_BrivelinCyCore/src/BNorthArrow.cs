@@ -358,9 +358,9 @@ namespace Brivelin.CyCore
 		{
 			switch (nameCase)
 			{
-				case TypeNameCase.Upper:
+				case TypeNameCase.UpperCase:
 					return ResourceHelper.GetString("BorderL");
-				case TypeNameCase.Lower:
+				case TypeNameCase.LowerCase:
 					return ResourceHelper.GetString("borderL");
 				case TypeNameCase.Plural:
 					return ResourceHelper.GetString("Borders");

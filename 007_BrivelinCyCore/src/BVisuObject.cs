@@ -412,7 +412,7 @@ namespace Brivelin.CyCore
 			// A relative name is resolved against the default paths for 3D files, and an absolute
 			// name is used as it is.
 			if (PathListItem.IsRelativePath(fileName))
-				filePath = IOManager.IORegistry[CyFileType.File3D].DefaultPaths.GetAbsolutePath(fileName);
+				filePath = IOManager.IORegistry[CyFileType.Object].DefaultPaths.GetAbsolutePath(fileName);
 			else
 				filePath = fileName;
 			if (File.Exists(filePath))

@@ -502,7 +502,7 @@ namespace Brivelin.CyCore
 		/// Ermittelt eine kurze sprechende Beschreibung für die Artikelposition. Eine Default-Bezeichnung wird hier generiert.
 		/// </summary>
 		public virtual string ItemDescription {
-			get { return GetTypeName(TypeNameCase.Up); }
+			get { return GetTypeName(TypeNameCase.UpperCase); }
 		}
 		/// <summary>
 		/// Gibt eine zusätzliche Objektinfo zurück oder setzt sie.
@@ -1001,7 +1001,7 @@ namespace Brivelin.CyCore
 		/// </summary>
 		/// <returns>ToolTipInfo/Beschreibung für das ToolTip.</returns>
 		public virtual string GetToolTipInfoObjectText() {
-			return GetTypeName(TypeNameCase.Up);
+			return GetTypeName(TypeNameCase.UpperCase);
 		}
 		#endregion
 		
@@ -1441,15 +1441,14 @@ namespace Brivelin.CyCore
 		/// Gibt den Hilfsdialog-Titel des Formulars JE ItemType an (NICHT DatenItem-abhängig, wie Property.PropertyText).
 		/// </summary>
 		public virtual string DialogTitle {
-			get { return GetTypeName(TypeNameCase.Up); }
+			get { return GetTypeName(TypeNameCase.UpperCase); }
 		}
 		/// <summary>
 		/// Zeigt einen entsprechenden Dialog mit den registrierten Dialogobjekten.
 		/// </summary>
 		/// <returns>Benutzerinteraktionsergebnis.</returns>
 		public DialogResult ShowDialog() {
-			return ShowDialog(Application.MDIWindow, CyGUI.Base.DialogCreateFlags.DistributeHelpButton | CyGUI.Base.DialogCreateFlags.DistributeOkButton | 
-			                  CyGUI.Base.DialogCreateFlags.DistributeCancelButton | CyGUI.Base.DialogCreateFlags.DistributePreviewButton);
+			return ShowDialog(Application.MDIWindow, CyGUI.Base.DialogCreateFlags.HelpButton | CyGUI.Base.DialogCreateFlags.Preview3DButton);
 		}
 		/// <summary>
 		/// Zeigt einen entsprechenden Dialog mit den registrierten Dialogobjekten.
@@ -1457,8 +1456,7 @@ namespace Brivelin.CyCore
 		/// <param name="owner">Dialogowner.</param>
 		/// <returns>Benutzerinteraktionsergebnis.</returns>
 		public DialogResult ShowDialog(IWin32Window owner) {
-			return ShowDialog(owner, CyGUI.Base.DialogCreateFlags.DistributeHelpButton | CyGUI.Base.DialogCreateFlags.DistributeOkButton | 
-			                  CyGUI.Base.DialogCreateFlags.DistributeCancelButton | CyGUI.Base.DialogCreateFlags.DistributePreviewButton);
+			return ShowDialog(owner, CyGUI.Base.DialogCreateFlags.HelpButton | CyGUI.Base.DialogCreateFlags.Preview3DButton);
 		}
 		/// <summary>
 		/// Zeigt einen entsprechenden Dialog mit den registrierten Dialogobjekten.
@@ -1517,9 +1515,9 @@ namespace Brivelin.CyCore
 		/// <returns>Typname (i. d. R. kurz) des Objektes.</returns>
 		public virtual string GetTypeName(TypeNameCase nameCase) {
 			switch (nameCase) {
-				case TypeNameCase.Up:
+				case TypeNameCase.UpperCase:
 					return ResourceHelper.GetString("BaseObject.TypeNameUp");
-				case TypeNameCase.CapitalAtFirst:
+				case TypeNameCase.UpperFirstCase:
 					return ResourceHelper.GetString("BaseObject.TypeName");
 				case TypeNameCase.PluralAndUp:
 					return ResourceHelper.GetString("BaseObject.TypeNames");
@@ -1910,7 +1908,7 @@ namespace Brivelin.CyCore
 			// Im Undo/Redo-Mechanismus muss immer angelegt werden (Idee: wer immer dazu berufen ist, soll sich in die Liste einklinken)
 			if (objectDocument != null) {
 				if (objectDocument.DocUndoManager != null) {
-					objectDocument.DocUndoManager.OpenEntry(UndoManager.UndoType.Changed, GetTypeName(TypeNameCase.Up));
+					objectDocument.DocUndoManager.OpenEntry(UndoManager.UndoType.Changed, GetTypeName(TypeNameCase.UpperCase));
 					// aktuellem Objekt-UndoEntry hinzufügen
 					bool result = objectDocument.DocUndoManager.AddElement(this);
 				}

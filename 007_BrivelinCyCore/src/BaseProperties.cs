@@ -158,7 +158,7 @@ namespace Brivelin.CyCore
                 BaseObject parent = base.Parent as BaseObject;
                 if (parent != null)
                 {
-                    registeredBaseObjectName = parent.GetTypeName(TypeNameCase.Norm);
+                    registeredBaseObjectName = parent.GetTypeName(TypeNameCase.Standard);
                 }
                 else
                 {

@@ -3550,6 +3550,34 @@ namespace Brivelin.CyCore
             this.versionLow = minorVersion;
         }
 
+        /// <summary>
+        /// Keeps the file version the document was read from.
+        /// </summary>
+        internal void OnReconstructVersion(int majorVersion, int minorVersion)
+        {
+            SetMajorMinorVersion(majorVersion, minorVersion);
+        }
+
+        /// <summary>
+        /// After loading: the document and its layers count as unchanged.
+        /// </summary>
+        internal void ResetChangedProperties(object properties)
+        {
+            SetModifiedFlag(false);
+        }
+
+        /// <summary>
+        /// Before writing: an edit still open is closed into the undo history, so it is saved
+        /// complete.
+        /// </summary>
+        internal void PrepareForSave()
+        {
+            if ((this.DocUndoManager != null) && (this.DocUndoManager.CurrentEntry != null))
+            {
+                this.DocUndoManager.CloseEntry();
+            }
+        }
+
         internal void OnDocumentBaseObjectModified(BaseObjectEventArgs eventArgs)
         {
             if ((eventArgs != null) && (eventArgs.Sender != null))

@@ -287,6 +287,17 @@ public class DocumentManager : IDocumentManager {
 	}
 
 	//===================================
+	// NotifyViewSettingsChanged
+
+	/// <summary>
+	/// Tells the listeners that the settings of a view changed (heard as a change of what the view shows).
+	/// </summary>
+	internal void NotifyViewSettingsChanged(ViewEventArgs e) {
+
+		FireViewVisibilityChanged (e);
+	}
+
+	//===================================
 	// FireActiveFoilChanged
 
 	internal void FireActiveFoilChanged(FoilEventArgs e) {
@@ -434,7 +445,7 @@ public class DocumentManager : IDocumentManager {
 		// Relative names are resolved against the default paths for this file type; the original
 		// fileName, not the resolved path, is passed to the loader.
 		if (PathListItem.IsRelativePath (fileName))
-			path = IOManager.IORegistry[CyFileType.Brivelin].DefaultPaths.GetAbsolutePath (fileName);
+			path = IOManager.IORegistry[CyFileType.Document].DefaultPaths.GetAbsolutePath (fileName);
 		else
 			path = Path.GetFullPath (fileName);
 
@@ -446,7 +457,7 @@ public class DocumentManager : IDocumentManager {
 			return;
 
 		// lookup a loader in the io register
-		foreach (ILoader loader in IOManager.IORegistry[CyFileType.Brivelin].Loaders) {
+		foreach (ILoader loader in IOManager.IORegistry[CyFileType.Document].Loaders) {
 
 			IDocumentLoader cyloader = loader as IDocumentLoader;
 
@@ -468,7 +479,7 @@ public class DocumentManager : IDocumentManager {
 		if (Application.Settings.General.UseWindowsFileDialog) {
 
 			// get the io registration record with all the loaders/writers
-			IORegister reg = IOManager.IORegistry[CyFileType.Brivelin];
+			IORegister reg = IOManager.IORegistry[CyFileType.Document];
 
 			// setup the dlg
 			if (DocumentManager.openDialog == null) {
@@ -511,8 +522,8 @@ public class DocumentManager : IDocumentManager {
 			}
 		}
 		else {
-			IORegister reg		= IOManager.IORegistry[CyFileType.Brivelin];
-			CyOpenFileDialog dlg	= new CyOpenFileDialog (CyFileType.Brivelin, reg.Loaders);
+			IORegister reg		= IOManager.IORegistry[CyFileType.Document];
+			CyOpenFileDialog dlg	= new CyOpenFileDialog (CyFileType.Document, reg.Loaders);
 
 			if (dlg.ShowDialog (owner) == DialogResult.OK) {
 
@@ -562,7 +573,7 @@ public class DocumentManager : IDocumentManager {
 
 				// The preview info is built from the file as it is before saving, and disposed
 				// right after each document so it never carries over to the next one.
-				this.projPreviewInfo = BrivelinFile.CreatePreviewInfo (doc.DocumentFileName, CyFileType.Brivelin);
+				this.projPreviewInfo = BrivelinFile.CreatePreviewInfo (doc.DocumentFileName, CyFileType.Document);
 			}
 
 			cancelled = this.SaveDocumentInternal (owner, doc, false);
@@ -595,7 +606,7 @@ public class DocumentManager : IDocumentManager {
 
 		try {
 
-            IORegister reg = IOManager.IORegistry[CyFileType.Brivelin];
+            IORegister reg = IOManager.IORegistry[CyFileType.Document];
             IDocumentWriter writer = reg.Writers[0] as IDocumentWriter;
 
 			if (writer == null) {
@@ -1196,7 +1207,7 @@ public class DocumentManager : IDocumentManager {
 		bool success = false;
 		bool result = false;
 
-		IORegister reg = IOManager.IORegistry[CyFileType.Brivelin];
+		IORegister reg = IOManager.IORegistry[CyFileType.Document];
 		IDocumentWriter writer = null;
 
 		// The stored file name is reused directly only when it exists on disk and Save As is not
@@ -1271,7 +1282,7 @@ public class DocumentManager : IDocumentManager {
 				}
 			}
 			else {
-				CySaveFileDialog dlg = new CySaveFileDialog (CyFileType.Brivelin, reg.Writers, filename);
+				CySaveFileDialog dlg = new CySaveFileDialog (CyFileType.Document, reg.Writers, filename);
 
 				if (dlg.ShowDialog (owner) == DialogResult.OK) {
 

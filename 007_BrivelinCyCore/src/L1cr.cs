@@ -11,5 +11,11 @@ namespace Brivelin.CyCore
         {
             return "#" + id;
         }
+
+        /// <summary>For ids whose stand-in is a name: returns the name as text.</summary>
+        internal static string L(string id)
+        {
+            return id;
+        }
     }
 }

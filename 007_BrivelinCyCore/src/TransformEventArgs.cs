@@ -27,7 +27,7 @@ namespace Brivelin.CyCore
 		/// <summary>
 		/// Starts as xy, but both constructors overwrite it with the caller's axis.
 		/// </summary>
-		private Brivelin.CyMath.Util.AxisType axis = Brivelin.CyMath.Util.AxisType.xy;
+		private Brivelin.CyMath.Util.AxisType axis = Brivelin.CyMath.Util.AxisType.XY;
 
 		/// <summary>
 		/// Tells handlers whether the transform uses a reference point together with the reference

@@ -2300,6 +2300,15 @@ namespace Brivelin.CyCore
                     v2dText.Tag = this[0].View;
             }
         }
+        /// <summary>
+        /// Rebuilds every representation, so that changed view settings (scale, clipping,
+        /// representation flags) take effect on the objects already shown.
+        /// </summary>
+        public virtual void ReInsertAllObjects()
+        {
+            RemoveAllObjects(true);
+            InsertAllObjects();
+        }
         #endregion ..............................................................................
     }// class ViewMan2D
 }

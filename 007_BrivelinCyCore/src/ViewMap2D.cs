@@ -608,7 +608,7 @@ namespace Brivelin.CyCore
 				string visStencilFilename;
 				if(PathListItem.IsRelativePath(relFilename))
 				{
-					visStencilFilename = IOManager.IORegistry[CyFileType.B3d].DefaultPaths.GetAbsolutePath(relFilename);
+					visStencilFilename = IOManager.IORegistry[CyFileType.Object].DefaultPaths.GetAbsolutePath(relFilename);
 				}
 				else
 				{

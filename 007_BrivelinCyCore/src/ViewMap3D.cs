@@ -1362,7 +1362,7 @@ namespace Brivelin.CyCore
 			// Drops that the base class accepts are refused for 2D image files.
 			if ( dropable )
 			{
-				if ( IOManager.IORegistry[CyFileType.Image2D].IsSupportedFileType( fileName ) )
+				if ( IOManager.IORegistry[CyFileType.Image].IsSupportedFileType( fileName ) )
 				{
 					return false;
 				}
@@ -1395,7 +1395,7 @@ namespace Brivelin.CyCore
 				return;
 			}
 
-			CyOpenFileDialog dialog = new CyOpenFileDialog( CyFileType.VisuMeshObject );
+			CyOpenFileDialog dialog = new CyOpenFileDialog( CyFileType.Mesh );
 			if ( dialog.ShowDialog() != DialogResult.OK )
 			{
 				return;
@@ -1442,16 +1442,16 @@ namespace Brivelin.CyCore
 				case 0: displayMode = DisplayMode.Points;
 						break;
 
-				case 1: displayMode = DisplayMode.Wireframe; 
+				case 1: displayMode = DisplayMode.Wire; 
 						break;
 
-				case 2: displayMode = DisplayMode.HiddenLines;
+				case 2: displayMode = DisplayMode.HiddenLine;
 						break;
 
-				case 3: displayMode = DisplayMode.FlatShaded;
+				case 3: displayMode = DisplayMode.Flat;
 						break;
 
-				case 4: displayMode = DisplayMode.SoftShaded;
+				case 4: displayMode = DisplayMode.GouraudTextured;
 						break;
 
 				case 6:	camera.Ortho = !camera.Ortho;
@@ -1496,7 +1496,7 @@ namespace Brivelin.CyCore
 					}
 					// If the texture fails to load, the mode still changes and the previous
 					// background image stays.
-					worldView.BackgroundMode = BackgroundMode.Image;
+					worldView.BackgroundMode = BackgroundMode.ImageStretch;
 
 					viewForm.Cursor = oldCursor;
 					viewForm.Invalidate();
@@ -1516,7 +1516,7 @@ namespace Brivelin.CyCore
 					{
 						worldView.BackgroundImage = backImage;
 					}
-					worldView.BackgroundMode = BackgroundMode.VGrad;
+					worldView.BackgroundMode = BackgroundMode.VerticalGradient;
 
 					viewForm.Cursor = oldCursor;
 					viewForm.Invalidate();
@@ -1536,7 +1536,7 @@ namespace Brivelin.CyCore
 					{
 						worldView.BackgroundImage = backImage;
 					}
-					worldView.BackgroundMode = BackgroundMode.HGrad;
+					worldView.BackgroundMode = BackgroundMode.HorizontalGradient;
 
 					viewForm.Cursor = oldCursor;
 					viewForm.Invalidate();
@@ -1556,7 +1556,7 @@ namespace Brivelin.CyCore
 					{
 						worldView.BackgroundImage = backImage;
 					}
-					worldView.BackgroundMode = BackgroundMode.FourWay;
+					worldView.BackgroundMode = BackgroundMode.GradientColors;
 
 					viewForm.Cursor = oldCursor;
 					viewForm.Invalidate();
@@ -1571,7 +1571,7 @@ namespace Brivelin.CyCore
 
 		protected bool BrowseForTexture( ref string fileName )
 		{
-			CyOpenFileDialog dialog = new CyOpenFileDialog( CyFileType.Image3D, IOManager.IORegistry[CyFileType.Image3D].Loaders );
+			CyOpenFileDialog dialog = new CyOpenFileDialog( CyFileType.Texture, IOManager.IORegistry[CyFileType.Texture].Loaders );
 			if ( dialog.ShowDialog() != DialogResult.OK )
 			{
 				return	false;

@@ -1523,13 +1523,13 @@ namespace Brivelin.CyCore
 									switch ( info.ObjectType )
 									{
 										case CygObjectType.Part:
-											category = IOManager.IOCategories[(object)101];
+											category = IOManager.IOCategories[(FileTypeCategoryType)101];
 											break;
 										case CygObjectType.Material:
-											category = IOManager.IOCategories[(object)104];
+											category = IOManager.IOCategories[(FileTypeCategoryType)104];
 											break;            
 										case CygObjectType.Mesh:
-											category = IOManager.IOCategories[(object)103];
+											category = IOManager.IOCategories[(FileTypeCategoryType)103];
 											break;
 									}
 									toolType = ToolPlaceObject.SpecializedToolTypes[category];
@@ -1538,12 +1538,12 @@ namespace Brivelin.CyCore
 							}
 						}
 					}
-					else if ( fileType == CyFileType.All )
+					else if ( fileType == CyFileType.Any )
 					{
 						// For the All type, the first category of type All that has a specialised
 						// tool wins. If none has one, the generic ToolPlaceObject stays in use.
 						foreach (IFileTypeCategory cat in IOManager.IOCategories)
-							if ( cat.FileType == CyFileType.All )
+							if ( cat.FileType == CyFileType.Any )
 							{
 								if (ToolPlaceObject.SpecializedToolTypes.ContainsKey(cat))
 								{

@@ -16,7 +16,9 @@ namespace Brivelin.CyMath {
 			ZAxis,
 			X = XAxis,
 			Y = YAxis,
-			Z = ZAxis
+			Z = ZAxis,
+			XY = ZAxis + 1,
+			Vector
 		};
 
 		/// <summary>

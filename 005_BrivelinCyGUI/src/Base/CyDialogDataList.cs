@@ -23,6 +23,19 @@ namespace Brivelin.CyGUI.Base
 			get { return owner; }
 		}
 
+		/// <summary>
+		/// The first data object of the given type (or derived from it), or null.
+		/// </summary>
+		public CyDialogData GetTypedObject(Type type)
+		{
+			foreach (object item in (ArrayList)this)
+			{
+				if (type.IsInstanceOfType(item))
+					return (CyDialogData)item;
+			}
+			return null;
+		}
+
 		public new CyDialogData this[int index]
 		{
 			get { return (CyDialogData)base[index]; }

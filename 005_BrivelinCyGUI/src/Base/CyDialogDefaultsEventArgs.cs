@@ -1,4 +1,5 @@
 using System;
+using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 
 namespace Brivelin.CyGUI.Base
@@ -21,6 +22,23 @@ namespace Brivelin.CyGUI.Base
 		public CyDialogDefaultsEventArgs(CyDialogPage dialogPage)
 		{
 			this.dialogPage = dialogPage;
+		}
+
+		/// <summary>
+		/// Points at the stored dialog defaults of the data object; with createIfNotFound false the
+		/// category stays null when none is stored yet (ReadDefaults then reports false).
+		/// </summary>
+		public CyDialogDefaultsEventArgs(CyDialogData dataObject, bool createIfNotFound)
+		{
+			this.configCategory = GlobalConfig.Categories[dataObject.GetCategoryName(CyConfigCategoryType.DefaultDialogData), createIfNotFound];
+		}
+
+		/// <summary>
+		/// Points at the dialog defaults of the data object, made empty when none is stored yet.
+		/// </summary>
+		public CyDialogDefaultsEventArgs(CyDialogData dataObject)
+			: this(dataObject, true)
+		{
 		}
 
 		public CyConfigCategory ConfigCategory

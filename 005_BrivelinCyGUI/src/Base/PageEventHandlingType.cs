@@ -10,6 +10,12 @@ namespace Brivelin.CyGUI.Base
         SelectedPageDataObject,
         SelectedPageDataParent,
         AllPages,
-        EachDataObjectOnce
+        EachDataObjectOnce,
+        OnSelChangedApply,
+        OnButtonApply,
+        OnlyPresentedData,
+        Delegate,
+        Import,
+        Local
 	}
 }

@@ -7,6 +7,12 @@ namespace Brivelin.CyGUI.Base
 	{
         Singular,
 		Plural,
-        Genitive
+        Genitive,
+        UpperCase,
+        UpperFirstCase,
+        LowerCase,
+        PluralAndUp,
+        Short,
+        Standard
 	}
 }

@@ -132,6 +132,31 @@ namespace Brivelin.CyGUI.Controls
         }
         bool allowItemMove = true;
 
+        /// <summary>
+        /// ShowCheckBoxes property: whether the folders carry check boxes (the owner-drawn list
+        /// draws none, so only false is shown as set).
+        /// </summary>
+        [System.ComponentModel.Category("Folders")]
+        [System.ComponentModel.DefaultValue(false)]
+        public bool ShowCheckBoxes
+        {
+            get { return showCheckBoxes; }
+            set { showCheckBoxes = value; }
+        }
+        bool showCheckBoxes = false;
+
+
+        /// <summary>
+        /// MenuAllowMultiSelect property: whether several folders can be selected at once.
+        /// </summary>
+        [System.ComponentModel.Category("Folders")]
+        [System.ComponentModel.DefaultValue(false)]
+        public bool MenuAllowMultiSelect
+        {
+            get { return ucPathListBox.SelectionMode == SelectionMode.MultiExtended; }
+            set { ucPathListBox.SelectionMode = value ? SelectionMode.MultiExtended : SelectionMode.One; }
+        }
+
 
         /// <summary>
         /// Gets the current collection of PathListItems.

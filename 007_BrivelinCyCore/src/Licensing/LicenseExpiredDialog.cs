@@ -29,7 +29,7 @@ namespace Brivelin.CyCore.Licensing
         /// <summary>
         /// Default constructor.
         /// </summary>
-        public LicenseExpiredDialog() : base(DialogCreateFlags.FullySpecifiedHelp)
+        public LicenseExpiredDialog() : base(DialogCreateFlags.HelpButton)
         {
             InitializeComponent();
             btnBuyOnLine.Text = VersionResources.LicenseBuyOnlineText;

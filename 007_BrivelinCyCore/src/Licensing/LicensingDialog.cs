@@ -28,7 +28,7 @@ namespace Brivelin.CyCore.Licensing
         //	ctor
         //
         // Initializes a new instance of the <see cref="LicensingDialog" /> class.
-        public LicensingDialog() : base(DialogCreateFlags.WithoutApply) {
+        public LicensingDialog() : base(DialogCreateFlags.None) {
             // this call is required by the Windows Form Designer.
             this.InitializeComponent();
             // check supported licensing systems

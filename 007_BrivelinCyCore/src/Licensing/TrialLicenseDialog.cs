@@ -49,7 +49,7 @@ namespace Brivelin.CyCore.Licensing
         /// <summary>
         /// Default constructor.
         /// </summary>
-        public TrialLicenseDialog() : base(DialogCreateFlags.FullySpecifiedHelp)
+        public TrialLicenseDialog() : base(DialogCreateFlags.HelpButton)
 		{
 			InitializeComponent();  
 

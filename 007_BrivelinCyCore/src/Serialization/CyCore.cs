@@ -337,7 +337,7 @@ namespace Brivelin.CyCore.Serialization
     }
     public PreviewInfo CreatePreviewInfo(string file)
     {
-      return BrivelinFile.CreatePreviewInfo(file, CyFileType.PERSISTENT_SYMBOL);
+      return BrivelinFile.CreatePreviewInfo(file, CyFileType.Symbol);
     }
     public string Name
     {

@@ -57,7 +57,7 @@ namespace Brivelin.CyCore.Settings
                     return dispMode;
                 }
 
-                return DisplayMode.Default;
+                return DisplayMode.FullFeatured;
             }
             set
             {
@@ -86,7 +86,7 @@ namespace Brivelin.CyCore.Settings
             // Clearing first keeps the items from being duplicated if EndInit runs more than once.
             this.Items.Clear();
             ImageComboBoxItem item = new ImageComboBoxItem(ResourceHelper.GetString("DisplayMode_Default"), ResourceHelper.LoadBitmap("Brivelin.CyCore.Resources.Settings.PreviewDisplayModeDefault.bmp"));
-            item.Tag = DisplayMode.Default;
+            item.Tag = DisplayMode.FullFeatured;
 
             this.Items.Add(item);
 
@@ -101,7 +101,7 @@ namespace Brivelin.CyCore.Settings
             int idxRstrFull = this.Items.Add(item);
 
             item = new ImageComboBoxItem(ResourceHelper.GetString("DisplayMode_Wireframe"), ResourceHelper.LoadBitmap("Brivelin.CyCore.Resources.Settings.PreviewDisplayModeWireframe.bmp"));
-            item.Tag = DisplayMode.Wireframe;
+            item.Tag = DisplayMode.Wire;
 
             this.Items.Add(item);
 

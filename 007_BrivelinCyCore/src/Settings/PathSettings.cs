@@ -45,7 +45,7 @@ namespace Brivelin.CyCore.Settings
             if (IOManager.IsInitialized)
             {
                 m_materialPaths = IOManager.IORegistry[CyFileType.Material].DefaultPaths;
-                m_objectPaths = IOManager.IORegistry[CyFileType.Scene].DefaultPaths;
+                m_objectPaths = IOManager.IORegistry[CyFileType.Object].DefaultPaths;
                 m_texturePaths = IOManager.IORegistry[CyFileType.Texture].DefaultPaths;
             }
             else

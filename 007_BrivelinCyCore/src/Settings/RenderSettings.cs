@@ -63,7 +63,7 @@ namespace Brivelin.CyCore.Settings
 			// The category is looked up for BViewPoint, index 0 and this type, matching the base
 			// constructor arguments, so a new instance starts from stored defaults.
 			args.ConfigCategory = GlobalConfig.Categories[GlobalConfig.GetCategoryName(
-				CyConfigCategoryType.GraphicData, typeof(BViewPoint), 0, typeof(RenderSettings))];
+				CyConfigCategoryType.DefaultDialogData, typeof(BViewPoint), 0, typeof(RenderSettings))];
 			ReadDefaults(args);
 		}
 

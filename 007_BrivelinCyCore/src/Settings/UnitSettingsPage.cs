@@ -82,9 +82,9 @@ namespace Brivelin.CyCore.Settings
 
 					// metric
 					if (this.useMetricCheckbox.Checked)
-						data.Flags |= UnitFlags.Metric;
+						data.Flags &= ~UnitFlags.UseImperialFormat;
 					else
-						data.Flags &= ~UnitFlags.Metric;
+						data.Flags |= UnitFlags.UseImperialFormat;
 
 					// decimal marks
 					if (this.useDecimalMarksCheckbox.Checked)
@@ -111,7 +111,7 @@ namespace Brivelin.CyCore.Settings
 					}
 
 					// metric
-					this.useMetricCheckbox.Checked = (((int)data.Flags & (int)UnitFlags.Metric) == (int)UnitFlags.Metric);
+					this.useMetricCheckbox.Checked = (((int)data.Flags & (int)UnitFlags.UseImperialFormat) == 0);
 					this.useDecimalMarksCheckbox.Checked = (((int)data.Flags & (int)UnitFlags.DecimalMarks) == (int)UnitFlags.DecimalMarks);
 					this.fractionalComboBox.SelectedPrecision = data.Precision;
 

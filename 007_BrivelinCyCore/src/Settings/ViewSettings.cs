@@ -151,8 +151,8 @@ public class ViewSettings : BaseProperties, ICyDialogPageProvider, ICyDialogDefa
 	public ViewSettings()
 		: base(typeof(BView3D), 0)
 	{
-		displayMode = DisplayMode.SHADED;
-		backgroundMode = BackgroundMode.FOUR_COLORS_SMOOTH_SHADING;
+		displayMode = DisplayMode.GouraudTextured;
+		backgroundMode = BackgroundMode.GradientColors;
 		backgroundColor = Color.LightSteelBlue;
 		backgroundImage = string.Empty;
 		topColor = Color.Blue;
@@ -249,7 +249,7 @@ public class ViewSettings : BaseProperties, ICyDialogPageProvider, ICyDialogDefa
 		}
 		else
 		{
-			IORegister register = IOManager.IORegistry[CyFileType.Picture];
+			IORegister register = IOManager.IORegistry[CyFileType.Image];
 			// Without a picture register the path is returned as given, relative or not.
 			result = (register != null && PathListItem.IsRelativePath(file)
 				? register.DefaultPaths.GetAbsolutePath(file)
@@ -279,7 +279,7 @@ public class ViewSettings : BaseProperties, ICyDialogPageProvider, ICyDialogDefa
 			{
 				return file;
 			}
-			IORegister register = IOManager.IORegistry[CyFileType.Picture];
+			IORegister register = IOManager.IORegistry[CyFileType.Image];
 			if (register != null)
 			{
 				result = register.DefaultPaths.GetAbsolutePath(file);
@@ -339,9 +339,9 @@ public class ViewSettings : BaseProperties, ICyDialogPageProvider, ICyDialogDefa
 		CyConfigOption cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_DisplayMode"];
 		// Each option falls back to the same default as the parameterless constructor when it is
 		// missing or null, so an empty category yields default settings.
-		displayMode = (DisplayMode)((cyConfigOption != null && cyConfigOption.Value != null) ? ((DisplayMode)cyConfigOption.Value) : DisplayMode.SHADED);
+		displayMode = (DisplayMode)((cyConfigOption != null && cyConfigOption.Value != null) ? ((DisplayMode)cyConfigOption.Value) : DisplayMode.GouraudTextured);
 		cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_BackgroundMode"];
-		backgroundMode = (BackgroundMode)((cyConfigOption != null && cyConfigOption.Value != null) ? ((BackgroundMode)cyConfigOption.Value) : BackgroundMode.FOUR_COLORS_SMOOTH_SHADING);
+		backgroundMode = (BackgroundMode)((cyConfigOption != null && cyConfigOption.Value != null) ? ((BackgroundMode)cyConfigOption.Value) : BackgroundMode.GradientColors);
 		cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_BackgroundColor"];
 		backgroundColor = ((cyConfigOption != null && cyConfigOption.Value != null) ? ((Color)cyConfigOption.Value) : Color.LightSteelBlue);
 		cyConfigOption = configCategory.Options["cyCore_Settings_ViewSettings_BackgroundImage"];
@@ -502,7 +502,7 @@ public class ViewSettingsPage : CyUserDialogPage
 		{
 			return;
 		}
-		CyOpenFileDialog cyOpenFileDialog = new CyOpenFileDialog(CyFileType.Picture, IOManager.IORegistry[CyFileType.Picture].Loaders);
+		CyOpenFileDialog cyOpenFileDialog = new CyOpenFileDialog(CyFileType.Image, IOManager.IORegistry[CyFileType.Image].Loaders);
 		IFileTypeCategory modelCategory = IOManager.IOCategories[FileTypeCategoryType.Models];
 		if (viewSettings.BackgroundImage != null && viewSettings.BackgroundImage.Length > 0)
 		{
@@ -601,18 +601,18 @@ public class ViewSettingsPage : CyUserDialogPage
 		{
 		default:
 			return;
-		case BackgroundMode.SOLID_COLOR:
+		case BackgroundMode.SingleColor:
 			backgroundColorLabelLabel.Enabled = true;
 			backgroundColorColorSelector.Enabled = true;
 			return;
-		case BackgroundMode.IMAGE_CENTERED:
-		case BackgroundMode.IMAGE_TILED:
-		case BackgroundMode.IMAGE_STRETCHED:
-		case BackgroundMode.IMAGE_FIT_TO_SCREEN:
+		case BackgroundMode.ImageCenter:
+		case BackgroundMode.ImageTile:
+		case BackgroundMode.ImageStretch:
+		case BackgroundMode.ImageFit:
 			backgroundImageLabelLabel.Enabled = true;
 			backgroundImageLabel.Enabled = true;
 			return;
-		case BackgroundMode.FOUR_COLORS_SMOOTH_SHADING:
+		case BackgroundMode.GradientColors:
 			topLeftLabelLabel.Enabled = true;
 			topCornersLabelLabel.Enabled = true;
 			topLeftColorColorSelector.Enabled = true;
@@ -668,19 +668,19 @@ public class ViewSettingsPage : CyUserDialogPage
 		displayModeComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
 		resources.ApplyResources(displayModeComboBox, "displayModeComboBox");
 		imageComboBoxItem.Image = (System.Drawing.Image)resources.GetObject("resource.Image");
-		imageComboBoxItem.Tag = Brivelin.MeltaBex.Public.DisplayMode.SHADED;
+		imageComboBoxItem.Tag = Brivelin.MeltaBex.Public.DisplayMode.GouraudTextured;
 		imageComboBoxItem.Text = "Shaded";
 		imageComboBoxItem2.Image = (System.Drawing.Image)resources.GetObject("resource.Image1");
-		imageComboBoxItem2.Tag = Brivelin.MeltaBex.Public.DisplayMode.HIDDEN_LINE;
+		imageComboBoxItem2.Tag = Brivelin.MeltaBex.Public.DisplayMode.HiddenLine;
 		imageComboBoxItem2.Text = "Hidden Line";
 		imageComboBoxItem3.Image = (System.Drawing.Image)resources.GetObject("resource.Image2");
-		imageComboBoxItem3.Tag = Brivelin.MeltaBex.Public.DisplayMode.WIRE;
+		imageComboBoxItem3.Tag = Brivelin.MeltaBex.Public.DisplayMode.Wire;
 		imageComboBoxItem3.Text = "Wireframe";
 		imageComboBoxItem4.Image = (System.Drawing.Image)resources.GetObject("resource.Image3");
-		imageComboBoxItem4.Tag = Brivelin.MeltaBex.Public.DisplayMode.VERTICES_ONLY;
+		imageComboBoxItem4.Tag = Brivelin.MeltaBex.Public.DisplayMode.Points;
 		imageComboBoxItem4.Text = "Verticies Only";
 		imageComboBoxItem5.Image = (System.Drawing.Image)resources.GetObject("resource.Image4");
-		imageComboBoxItem5.Tag = Brivelin.MeltaBex.Public.DisplayMode.CONSTRUCTION;
+		imageComboBoxItem5.Tag = Brivelin.MeltaBex.Public.DisplayMode.Construction;
 		imageComboBoxItem5.Text = "Construction";
 		displayModeComboBox.Items.AddRange(new object[]
 		{
@@ -691,7 +691,7 @@ public class ViewSettingsPage : CyUserDialogPage
 			imageComboBoxItem5
 		});
 		displayModeComboBox.Name = "displayModeComboBox";
-		displayModeComboBox.SelectedMode = Brivelin.MeltaBex.Public.DisplayMode.SHADED;
+		displayModeComboBox.SelectedMode = Brivelin.MeltaBex.Public.DisplayMode.GouraudTextured;
 		resources.ApplyResources(displayModeLabel, "displayModeLabel");
 		displayModeLabel.Name = "displayModeLabel";
 		backgroundGroupBox.Controls.Add(bottomRightColorColorSelector);

@@ -266,7 +266,7 @@ namespace Brivelin.CyCore.UndoRedo
 		public bool AddOneEntry (UndoType type, BaseObject obj)
 		{
 			// The upper-case type name of the object serves as the description.
-			return AddOneEntry (type, obj, obj.GetTypeName (TypeNameCase.UPPER_CASE));
+			return AddOneEntry (type, obj, obj.GetTypeName (TypeNameCase.UpperCase));
 		}
 		public bool AddOneEntry (UndoType type, BaseObject obj, string desc)
 		{

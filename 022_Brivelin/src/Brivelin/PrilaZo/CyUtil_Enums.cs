@@ -71,6 +71,7 @@ namespace Brivelin.PrilaZo
     None = 0x00
     , UseImperialFormat = 0x01
     , CombineFeetInch = 0x02
+    , DecimalMarks = 0x04
   }
 
   /// <summary>

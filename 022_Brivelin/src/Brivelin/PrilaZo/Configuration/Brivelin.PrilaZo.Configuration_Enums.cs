@@ -27,6 +27,7 @@ namespace Brivelin.PrilaZo.Configuration
     DefaultDialogData
     , DefaultData
     , PlugIn
+    , Session
   }
 
   /// <summary>

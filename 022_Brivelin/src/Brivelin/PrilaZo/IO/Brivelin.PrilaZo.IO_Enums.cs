@@ -27,7 +27,10 @@ namespace Brivelin.PrilaZo.IO
     CYFILE_CAM,
     CYFILE_CYRR,
     Unknown = 0x62,
-    Custom
+    Custom,
+    Mesh,
+    Part,
+    Symbol
   }
 
   /// <summary>
@@ -60,6 +63,7 @@ namespace Brivelin.PrilaZo.IO
     , Materials
     , Unknown
     , Custom = 99
+    , Models
   }
 
   /// <summary>

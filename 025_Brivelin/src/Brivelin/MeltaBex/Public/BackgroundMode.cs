@@ -20,5 +20,8 @@ namespace Brivelin.MeltaBex.Public
 		/// Gradient backgrounds use the renderer's top, high, low and bottom colours.
 		/// </summary>
 		GradientColors,
+		ImageFit,
+		VerticalGradient,
+		HorizontalGradient,
 	}
 }

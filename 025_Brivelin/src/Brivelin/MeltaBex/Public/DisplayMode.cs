@@ -21,5 +21,10 @@ namespace Brivelin.MeltaBex.Public
 		/// FullFeatured is the last value in the list.
 		/// </summary>
 		FullFeatured,
+		Points,
+		Construction,
+		Rasterized,
+		RasterizedFull,
+		Outline,
 	}
 }
