@@ -331,7 +331,7 @@ namespace Brivelin.CyCore
 		public ViewManSection (CyCore.Document doc, Matrix4 viewTrans, SectionData sectionData) : base (doc, viewTrans)
 		{
 			if (sectionData == null)
-				throw new BaseArgumentNullException (ViewManSection.resourceManager ["ViewManSection.ctor.sectionDataIsNull"]);
+				throw new BaseArgumentNullException (ResourceHelper.GetString("ViewManSection.ctor.sectionDataIsNull"));
 			this.sectionData = sectionData;
 			delayedInserts = new DelayedInsertList (this);
 			this.InitClipProperties ();
@@ -489,14 +489,14 @@ namespace Brivelin.CyCore
         public bool InsideClippingPlanes(BBox3 bBox)
         {
             if (bBox == null)
-                throw new BaseArgumentNullException(ViewManSection.resourceManager["ViewManSection.InsideClippingPlanes.bBox"]);
+                throw new BaseArgumentNullException(ResourceHelper.GetString("ViewManSection.InsideClippingPlanes.bBox"));
             CyMath.Plane[] clippingPlanes = null;
             if (this.sectionData != null)
             {
                 clippingPlanes = this.sectionData.GetClippingPlanes();
             }
             if (clippingPlanes == null)
-                throw new BaseNullReferenceException(ViewManSection.resourceManager["ViewManSection.InsideClippingPlanes.clippingPlanesIsNull"]);
+                throw new BaseNullReferenceException(ResourceHelper.GetString("ViewManSection.InsideClippingPlanes.clippingPlanesIsNull"));
 
             // Die 8 Ecken
             Vector3 min = bBox.min;
@@ -661,9 +661,9 @@ namespace Brivelin.CyCore
         protected virtual CyMath.Util.PlaneSide GetClipPlanesSide (Vector3 point, CyMath.Plane[] clippingPlanes)
         {
 			if (point == null)
-				throw new BaseArgumentNullException (resourceManager ["ViewMan.GetClipPlanesSide.pointIsNull"]);
+				throw new BaseArgumentNullException (ResourceHelper.GetString("ViewMan.GetClipPlanesSide.pointIsNull"));
 			if (clippingPlanes == null)
-				throw new BaseArgumentNullException (resourceManager ["ViewMan.GetClipPlanesSide.clippingPlanesIsNull"]);
+				throw new BaseArgumentNullException (ResourceHelper.GetString("ViewMan.GetClipPlanesSide.clippingPlanesIsNull"));
             bool isOnPlane = false;
             foreach (CyMath.Plane plane in clippingPlanes)
             {
@@ -1329,7 +1329,7 @@ namespace Brivelin.CyCore
 			// The flag is cleared before the computation, so an insert or removal during the run
 			// marks the content dirty again instead of being lost.
 			this.hiddenLineContentChanged = false;
-			HiddenLine hiddenLine = new HiddenLine (eUnitOfMeasurement.Millimeter);
+			HiddenLine hiddenLine = new HiddenLine (eUnitOfMeasurement.mm);
 			foreach (BaseObject currBaseObject in this.baseTriangledObjectInfo.Keys)
 			{
 			  if( currBaseObject == null )

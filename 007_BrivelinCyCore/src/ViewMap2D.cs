@@ -1133,9 +1133,9 @@ namespace Brivelin.CyCore
 									// where that segment belongs to an infinite helper line.
 									// Crossings that fall exactly on an endpoint of a finite line
 									// are skipped, since the vertex snap already covers them.
-									if (result2 == Line2.IntersectLineResult.HasIntersect2OnSeg2 && !(sdInner.SnapObject is V2DLine && sdInner.SnapObject.Infinite && sdOuter.SnapObject is V2DLine && sdOuter.SnapObject.Infinite)) continue;
-								if (result2 == Line2.IntersectLineResult.HasIntersect2OnSeg1 && !(sdOuter.SnapObject is V2DLine && sdOuter.SnapObject.Infinite)) continue;
-								if (result2 == Line2.IntersectLineResult.HasIntersect1OnSeg2 && !(sdInner.SnapObject is V2DLine && sdInner.SnapObject.Infinite)) continue;
+									if (result2 == Line2.IntersectLineResult.Outside && !(sdInner.SnapObject is V2DLine && sdInner.SnapObject.Infinite && sdOuter.SnapObject is V2DLine && sdOuter.SnapObject.Infinite)) continue;
+								if (result2 == Line2.IntersectLineResult.InsideObject && !(sdOuter.SnapObject is V2DLine && sdOuter.SnapObject.Infinite)) continue;
+								if (result2 == Line2.IntersectLineResult.InsideSubject && !(sdInner.SnapObject is V2DLine && sdInner.SnapObject.Infinite)) continue;
 								if (sdInner.SnapObject is V2DLine && !sdInner.SnapObject.Infinite && (smallestDistSnapPoint.NearEqual(sdInner.SnapLine.p1) || smallestDistSnapPoint.NearEqual(sdInner.SnapLine.p2))) continue;
 								if (sdOuter.SnapObject is V2DLine && !sdOuter.SnapObject.Infinite && (smallestDistSnapPoint.NearEqual(sdOuter.SnapLine.p1) || smallestDistSnapPoint.NearEqual(sdOuter.SnapLine.p2))) continue;
 

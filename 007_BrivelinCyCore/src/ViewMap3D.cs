@@ -1808,7 +1808,7 @@ namespace Brivelin.CyCore
 
 			if ( removeHiddenLines )
 			{
-				HiddenLine hiddenLine = new HiddenLine( eUnitOfMeasurement.Millimeter );
+				HiddenLine hiddenLine = new HiddenLine( eUnitOfMeasurement.mm );
 
 				foreach ( ViewManSection.TriangledObject tObj in triangledObjects )
 				{

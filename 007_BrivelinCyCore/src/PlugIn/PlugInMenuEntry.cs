@@ -212,7 +212,7 @@ namespace Brivelin.CyCore.PlugIn
 				string category;
 				// CategoryOffset marks a custom category: the custom string replaces the enum name
 				// in the key, and it stays empty if never set.
-				if ( entryCategory == MenuCategories.CategoryOffset )
+				if ( entryCategory == MenuCategories.PlugInDefined )
 				{
 					category = customCategory;
 				}
@@ -222,7 +222,7 @@ namespace Brivelin.CyCore.PlugIn
 				}
 
 				string subCategory;
-				if ( entrySubCategory == SubMenuCategories.SubCategoryOffset )
+				if ( entrySubCategory == SubMenuCategories.PlugInDefined )
 				{
 					subCategory = customSubCategory;
 				}

@@ -376,7 +376,7 @@ namespace Brivelin.CyCore.Settings
                     CybUtil.Logging.Log(
                         this,
                         "Could not create CheckableType from config.",
-                        ex);
+                        ex, CybUtil.LoggingType.Error);
                 }
 
                 if (checkableType != null)
