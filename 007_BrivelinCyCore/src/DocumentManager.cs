@@ -403,7 +403,7 @@ public class DocumentManager : IDocumentManager {
 
 		if (cat != null) {
 
-			IView newView = cat.CreateView (doc, foil, startScale);
+			IView newView = cat.OnProjectStart (doc, foil, startScale);
 
 			if (newView != null) {
 

@@ -41,8 +41,21 @@ namespace Brivelin.CyCore.Collections
 			}
 		}
 
+		/// <summary>
+		/// When set, a property object already in the list is not added a second time (Add then
+		/// gives its index).
+		/// </summary>
+		public bool IsUnique
+		{
+			get { return isUnique; }
+			set { isUnique = value; }
+		}
+		private bool isUnique;
+
 		public int Add(BaseProperties value)
 		{
+			if (isUnique && base.Contains(value))
+				return base.IndexOf(value);
 			SetParent(value);
 			return base.Add(value);
 		}

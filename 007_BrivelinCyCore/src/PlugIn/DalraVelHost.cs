@@ -31,6 +31,11 @@ namespace Brivelin.CyCore.PlugIn
 		/// </summary>
 		private static readonly PlugInDataList m_PlugIns = new PlugInDataList();
 		/// <summary>
+		/// The name of the application configuration section that lists plug-ins (no configuration
+		/// file of the project names one; stand-in: the member's name as text).
+		/// </summary>
+		public const string PlugInConfigSection = "PlugInConfigSection";
+		/// <summary>
 		/// A collection for the loaded and tested plug-ins after loading.
 		/// </summary>
 		public static PlugInDataList PlugIns
