@@ -73,6 +73,13 @@ namespace Brivelin.CyCore
 		}
 
     #region Vom Komponenten-Designer generierter Code
+    /// <summary>
+    /// Builds the page's controls.
+    /// </summary>
+    private void InitializePage() {
+      InitializeComponent();
+    }
+
     /// <summary> 
     /// Erforderliche Methode für die Designer-Unterstützung - 
     /// der Inhalt der Methode darf nicht mit dem Code-Editor geändert werden.

@@ -152,6 +152,29 @@ namespace Brivelin.CyCore.Settings
         }
         #endregion
 
+        #region RadialGrid
+        private bool radialGridEnabled;
+        private bool radialProjectPoint;
+
+        /// <summary>
+        /// Specifies if the radial grid is snapped to (the Control key inverts it).
+        /// </summary>
+        public bool RadialGridEnabled
+        {
+            get { return radialGridEnabled; }
+            set { radialGridEnabled = value; }
+        }
+
+        /// <summary>
+        /// Specifies if a point snapped to the radial grid is projected onto its circle.
+        /// </summary>
+        public bool RadialProjectPoint
+        {
+            get { return radialProjectPoint; }
+            set { radialProjectPoint = value; }
+        }
+        #endregion
+
         #region SnapableObjects
         private TypeList snapables;
 

@@ -79,6 +79,14 @@ namespace Brivelin.CyCore.Settings
             InitializePage();
         }
 
+        /// <summary>
+        /// Builds the page's controls.
+        /// </summary>
+        private void InitializePage()
+        {
+            InitializeComponent();
+        }
+
         private void selectAllButton_Click(object sender, System.EventArgs e)
         {
             typeListBox.SelectAll();

@@ -172,5 +172,46 @@ namespace Brivelin.CyCore.Settings
             }
         }
         #endregion
+
+        /// <summary>
+        /// Empties the list view, releasing the combo box of each row.
+        /// </summary>
+        private void Clear()
+        {
+            foreach (CLVItem item in listViewUnitSettings.Items)
+            {
+                if (item.SubItems.Count > 1 && item.SubItems[1].Control != null)
+                    item.SubItems[1].Control.Dispose();
+            }
+            listViewUnitSettings.Items.Clear();
+        }
+
+        /// <summary>
+        /// Adds one row for the unit: its name, and a combo box of its descriptions showing the
+        /// one presented now (the row's index is the unit's index, see UpdateDialogData).
+        /// </summary>
+        private void AddUnit(Unit unit)
+        {
+            CLVItem item = new CLVItem(listViewUnitSettings);
+            CLVSubItem nameItem = new CLVSubItem();
+            nameItem.Text = unit.LocalizedName;
+            item.SubItems.Add(nameItem);
+
+            ComboBox comboBox = new ComboBox();
+            comboBox.DropDownStyle = ComboBoxStyle.DropDownList;
+            int selected = -1;
+            foreach (UnitDescription description in unit.Descriptions)
+            {
+                int index = comboBox.Items.Add(description.LocalizedName);
+                if (description == unit.PresentationDescription)
+                    selected = index;
+            }
+            comboBox.SelectedIndex = selected;
+            CLVSubItem descriptionItem = new CLVSubItem();
+            descriptionItem.Control = comboBox;
+            item.SubItems.Add(descriptionItem);
+
+            listViewUnitSettings.Items.Add(item);
+        }
     }
 }
