@@ -2032,8 +2032,9 @@ namespace Brivelin.CyCore
                                     // closing edge is always tested, even for an open polygon. For
                                     // 4 points the edges are 0-1, 1-2, 2-3 and 3-0.
                                     int     j = (i + 1) % nPoints;
+                                    double      lambda = 0;
                                     Vector2     closestPoint = Vector2.SounderPoint(point,
-                                                                                    poly.Points[i], poly.Points[j]);
+                                                                                    poly.Points[i], poly.Points[j], ref lambda);
                                     if (closestPoint != null)
                                     {
                                         // A foot point is only used when it lies on the segment

@@ -465,7 +465,7 @@ namespace Brivelin.CyCore
 			{
 				// The +0.5 aims at the pixel centre. A hit is stored for the next mouse-down or
 				// mouse-up to pick or drag. A miss clears the stored pick only once.
-				if ( worldView.SnapCursor( e.X+0.5, e.Y+0.5, world, camera, (ISceneNode)null, SnapFlags.SnapOnAll, (double)Application.Settings.Snap.SnapRadius, ref snapResult ) )
+				if ( worldView.SnapCursor( e.X+0.5, e.Y+0.5, world, camera, (ISceneNode)null, SnapFlags.SnapOnAll, (double)Application.Settings.Snap.SnapRadius, out snapResult ) )
 				{
 					lastPickedObject = snapResult.NodeHit;
 					lastPickedPosition = snapResult.PointHit;
@@ -1078,7 +1078,7 @@ namespace Brivelin.CyCore
 			Vector2 initialDC = worldView.WCtoDC( point );
 
 			SnapResult snapResult = default(SnapResult);
-			if ( worldView.SnapCursor( initialDC.x, initialDC.y, world, camera, snapInfo.IgnoreObjects, SnapFlags.SnapOnAll, (double)Application.Settings.Snap.SnapRadius, ref snapResult ) )
+			if ( worldView.SnapCursor( initialDC.x, initialDC.y, world, camera, snapInfo.IgnoreObjects, SnapFlags.SnapOnAll, (double)Application.Settings.Snap.SnapRadius, out snapResult ) )
 			{
 				SnapData snapData = new SnapData( snapResult.PointHit.GetDistanceTo(point), initialDC, SnapData.SnapType.Point );
 				snapData.SnapPointWC = snapResult.PointHit;

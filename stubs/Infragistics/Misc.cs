@@ -18,6 +18,7 @@ namespace Infragistics.Win.Misc
         public Appearance Appearance { get; set; } = new Appearance();
         public bool SupportThemes { get; set; }
         public DefaultableBoolean UseOsThemes { get; set; }
+        public bool UseAppStyling { get; set; }
         public Appearance ContentAreaAppearance { get; set; } = new Appearance();
         public Appearance HeaderAppearance { get; set; } = new Appearance();
     }
@@ -54,6 +55,7 @@ namespace Infragistics.Win.UltraWinEditors
         public Color BorderShadowColor { get; set; }
         public Color ImageTransparentColor { get; set; }
         public DefaultableBoolean UseOsThemes { get; set; }
+        public bool UseAppStyling { get; set; }
         private Appearance appearance = new Appearance();
         public Appearance Appearance
         {
