@@ -164,7 +164,7 @@ namespace Brivelin.CyCore
             if (tool == null)
                 return;
 
-            if (tool.ExclusivityMode == ToolExclusivityMode.SelfExclusive)
+            if (tool.ExclusivityMode == Tool.ExclusiveMode.Exclusive)
             {
                 if (!IsEmpty)
                     AbortAllTools();

@@ -520,7 +520,7 @@ namespace Brivelin.CyCore
 			// pan even while such a tool runs.
 			if (!toolStack.IsEmpty )
 			{
-				if ( toolStack.Peek().ExclusiveFlag ) 
+				if ( toolStack.Peek().ExclusivityMode == Tool.ExclusiveMode.Exclusive ) 
 				{
 					if ((Control.ModifierKeys & System.Windows.Forms.Keys.Alt) == 0)
 					{

@@ -72,7 +72,7 @@ namespace Brivelin.CyCore.Settings
             }
             else
             {
-                this.InitializeControls();
+                this.InitializeComponent();
             }
         }
 
@@ -539,7 +539,7 @@ namespace Brivelin.CyCore.Settings
         {
             base.PostInitialize();
             // Completes deferred construction for pages created with preInitialize set.
-            this.InitializeControls();
+            this.InitializeComponent();
         }
 
         private void setupViewport_Click(object sender, EventArgs e)

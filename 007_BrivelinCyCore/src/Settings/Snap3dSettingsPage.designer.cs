@@ -42,7 +42,7 @@ namespace Brivelin.CyCore.Settings
             }
             else
             {
-                this.InitializeComponent();
+                this.InitializeLayout();
             }
         }
 
@@ -123,7 +123,7 @@ namespace Brivelin.CyCore.Settings
         public override void PostInitialize()
         {
             base.PostInitialize();
-            this.InitializeComponent();
+            this.InitializeLayout();
         }
 
         private void InitializeLayout()
