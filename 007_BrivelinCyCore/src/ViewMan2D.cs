@@ -363,8 +363,8 @@ namespace Brivelin.CyCore
                             if (bBox.IsEmpty)
                             {
                                 // Invalidate whole view
-                                if (viewMap.b_ != null)
-                                { viewMap.b_.Invalidate(); break; }
+                                if (viewMap.ViewControlX != null)
+                                { viewMap.ViewControlX.Invalidate(); break; }
                             }//if
                             // Invalidate region of interest
                             viewMap.InvalidateRect(bBox, true, false);
