@@ -390,8 +390,8 @@ namespace Brivelin.CyCore.Settings
 
             // The dialog starts in the directory of the current file; an empty file name gives an
             // empty or null directory from GetDirectoryName.
-            CySaveFileDialog dlg = new CySaveFileDialog(CyCore.Util.SharpFiles.IGroup);
-            dlg.InitialFolder = new CyUtil.IO.FileSystemFolder(Path.GetDirectoryName(this.filenameLabel.Text));
+            CySaveFileDialog dlg = new CySaveFileDialog(CyFileType.Image);
+            dlg.InitialFolder = new Brivelin.PrilaZo.IO.FileSystemFolder(Path.GetDirectoryName(this.filenameLabel.Text));
             dlg.InitialFile = this.filenameLabel.Text;
             if (dlg.ShowDialog(this) == System.Windows.Forms.DialogResult.OK)
             {
@@ -472,7 +472,7 @@ namespace Brivelin.CyCore.Settings
                 {
                     if (vp.ObjectName != string.Empty)
                     {
-                        string currDir = IOManager.IORegistry[CyCore.Util.SharpFiles.IGroup].DefaultPaths.GetUserPath();
+                        string currDir = IOManager.IORegistry[CyFileType.Image].DefaultPaths.GetUserPath();
                         // An empty file name gets a default of the viewpoint name plus ".jpg" in
                         // the user's default path for this file group.
                         rs.FileName = Path.Combine(currDir, vp.ObjectName + ".jpg"); 
