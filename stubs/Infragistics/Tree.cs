@@ -21,8 +21,31 @@ namespace Infragistics.Win.UltraWinTree
         public Appearance NodeAppearance { get { Changed?.Invoke(); return node; } }
         public Appearance SelectedNodeAppearance { get { Changed?.Invoke(); return selected; } }
         public NodeStyle NodeStyle { get { return style; } set { style = value; Changed?.Invoke(); } }
+        /// <summary>Whether the node's text may be edited (Default: as the tree says).</summary>
+        public DefaultableBoolean LabelEdit { get; set; }
         internal object NodeImage { get { return node.Image; } }
         internal object SelectedImage { get { return selected.Image; } }
+    }
+
+    public enum AllowCellEdit { Default, FullRowSelect }
+
+    /// <summary>Column settings of a set of nodes.</summary>
+    public class UltraTreeColumnSet
+    {
+        public AllowCellEdit AllowCellEdit { get; set; }
+    }
+
+    /// <summary>The tree's column settings; FullRowSelect selects whole rows.</summary>
+    public class ColumnSettings
+    {
+        internal Action<bool> FullRowChanged;
+        private AllowCellEdit allowCellEdit;
+        public AllowCellEdit AllowCellEdit
+        {
+            get { return allowCellEdit; }
+            set { allowCellEdit = value; FullRowChanged?.Invoke(value == AllowCellEdit.FullRowSelect); }
+        }
+        public UltraTreeColumnSet RootColumnSet { get; set; }
     }
 
     /// <summary>A node: key, text, tag, child nodes, check state.</summary>
@@ -121,7 +144,21 @@ namespace Infragistics.Win.UltraWinTree
         private readonly Dictionary<Image, string> imageKeys = new Dictionary<Image, string>();
         private bool imagesPending;
 
-        public UltraTree() { treeOverride.Changed = RequestImages; CheckBoxes = false; }
+        private readonly ColumnSettings columnSettings = new ColumnSettings();
+
+        public UltraTree() { treeOverride.Changed = RequestImages; CheckBoxes = false; columnSettings.FullRowChanged = v => FullRowSelect = v; LabelEdit = true; }
+        public ColumnSettings ColumnSettings { get { return columnSettings; } }
+
+        /// <summary>A label is editable only where the node's (or else the tree's) Override allows it.</summary>
+        protected override void OnBeforeLabelEdit(NodeLabelEditEventArgs e)
+        {
+            DefaultableBoolean allowed = (e.Node as UltraTreeNode)?.OverrideOrNull?.LabelEdit ?? DefaultableBoolean.Default;
+            if (allowed == DefaultableBoolean.Default)
+                allowed = treeOverride.LabelEdit;
+            if (allowed != DefaultableBoolean.True)
+                e.CancelEdit = true;
+            base.OnBeforeLabelEdit(e);
+        }
         public void BeginInit() { }
         public void EndInit() { RequestImages(); }
         public new TreeNodesCollection Nodes { get { return nodes ?? (nodes = new TreeNodesCollection(base.Nodes)); } }
