@@ -363,8 +363,8 @@ namespace Brivelin.CyCore
                             if (bBox.IsEmpty)
                             {
                                 // Invalidate whole view
-                                if (viewMap.b_ != null)
-                                { viewMap.b_.Invalidate(); break; }
+                                if (viewMap.ViewControlX != null)
+                                { viewMap.ViewControlX.Invalidate(); break; }
                             }//if
                             // Invalidate region of interest
                             viewMap.InvalidateRect(bBox, true, false);
@@ -2032,8 +2032,9 @@ namespace Brivelin.CyCore
                                     // closing edge is always tested, even for an open polygon. For
                                     // 4 points the edges are 0-1, 1-2, 2-3 and 3-0.
                                     int     j = (i + 1) % nPoints;
+                                    double      lambda = 0;
                                     Vector2     closestPoint = Vector2.SounderPoint(point,
-                                                                                    poly.Points[i], poly.Points[j]);
+                                                                                    poly.Points[i], poly.Points[j], ref lambda);
                                     if (closestPoint != null)
                                     {
                                         // A foot point is only used when it lies on the segment
@@ -2299,6 +2300,15 @@ namespace Brivelin.CyCore
                 if (Count > 0)
                     v2dText.Tag = this[0].View;
             }
+        }
+        /// <summary>
+        /// Rebuilds every representation, so that changed view settings (scale, clipping,
+        /// representation flags) take effect on the objects already shown.
+        /// </summary>
+        public virtual void ReInsertAllObjects()
+        {
+            RemoveAllObjects(true);
+            InsertAllObjects();
         }
         #endregion ..............................................................................
     }// class ViewMan2D

@@ -23,6 +23,19 @@ namespace Brivelin.CyGUI.Base
 			get { return owner; }
 		}
 
+		/// <summary>
+		/// The first data object of the given type (or derived from it), or null.
+		/// </summary>
+		public CyDialogData GetTypedObject(Type type)
+		{
+			foreach (object item in (ArrayList)this)
+			{
+				if (type.IsInstanceOfType(item))
+					return (CyDialogData)item;
+			}
+			return null;
+		}
+
 		public new CyDialogData this[int index]
 		{
 			get { return (CyDialogData)base[index]; }
@@ -42,19 +55,6 @@ namespace Brivelin.CyGUI.Base
 		public void Insert(int index, CyDialogData value) { base.Insert(index, value); }
 		public void Remove(CyDialogData value) { base.Remove(value); }
 		public void CopyTo(CyDialogData[] array, int arrayIndex) { base.CopyTo(array, arrayIndex); }
-
-		/// <summary>
-		/// The first data object that is of the given type or derives from it, or null.
-		/// </summary>
-		public CyDialogData GetTypedObject(Type type)
-		{
-			foreach (object item in (ArrayList)this)
-			{
-				if (type.IsInstanceOfType(item))
-					return (CyDialogData)item;
-			}
-			return null;
-		}
 
 		public new ICyDialogDataEnumerator GetEnumerator()
 		{

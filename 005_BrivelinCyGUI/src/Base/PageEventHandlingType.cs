@@ -11,6 +11,12 @@ namespace Brivelin.CyGUI.Base
         SelectedPageDataParent,
         AllPages,
         EachDataObjectOnce,
-        None
+        None,
+        OnSelChangedApply,
+        OnButtonApply,
+        OnlyPresentedData,
+        Delegate,
+        Import,
+        Local
 	}
 }

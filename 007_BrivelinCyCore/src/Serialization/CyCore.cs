@@ -163,7 +163,7 @@ namespace Brivelin.CyCore.Serialization
           cygFile.Header.Signature = ( BrivelinChunkIDs.CYG_CHUNK_ID_CYP_FILEHEAD ); cygFile.Header.VersionHigh = ( VersionHigh ); cygFile.Header.VersionLow = ( VersionLow ); StreamingContext context = Brivelin.PrilaZo.Serialization.Util.DefaultFormatter.Context; SerializationContext serializationContext = context.Context as SerializationContext; if ( serializationContext != null ) { serializationContext.CurrentLoader = ( null ); serializationContext.CurrentWriter = ( this ); serializationContext.FileVersionHigh = ( cygFile.Header.VersionHigh ); serializationContext.FileVersionLow = ( cygFile.Header.VersionLow ); }
           FileChunk fileChunk = CreateDocumentChunk( doc ); if ( fileChunk == null ) { throw new BaseNullReferenceException(A.UA.L(29215)); }
           cygFile.Chunks.Add( fileChunk ); if ( showProgress ) { StepProgress( progressDlg , A.UA.L(29166) ); }
-          MaterialList materialList = new MaterialList(); TextureList textureList = new TextureList(); DictionaryEntryList list = new DictionaryEntryList( ); foreach ( BaseObject current in doc.DocumentGroup.BaseObjectList ) { BFoil bFoil = current as BFoil; if ( bFoil != null ) { BView view = bFoil as BView; if ( view != null && !view.IsValid ) { CyUtil.Logging.Log( this , A.UA.L(29043) , A.UA.L(29286) , LoggingType.Warning );
+          MaterialList materialList = new MaterialList(); TextureList textureList = new TextureList(); DictionaryEntryList list = new DictionaryEntryList( ); foreach ( BaseObject current in doc.DocumentGroup.BaseObjectList ) { BFoil bFoil = current as BFoil; if ( bFoil != null ) { BView view = bFoil as BView; if ( view != null && !view.IsValid ) { Logging.Log( this , A.UA.L(29043) , A.UA.L(29286) , LoggingType.Warning );
                 continue; } fileChunk = CreateFoilChunk( bFoil ); if ( fileChunk == null ) { throw new BaseNullReferenceException(A.UA.L(29341)); }
                 cygFile.Chunks.Add( fileChunk ); if ( showProgress ) { StepProgress( progressDlg , A.UA.L(29166) ); }
                 IIBaseObjectEnumerator enumerator = bFoil.BaseObjectList.GetEnumerator(); try { while (enumerator.MoveNext()) { BaseObject baseObject = (BaseObject)enumerator.Current; if ( baseObject is BFoil ) { throw new BaseNotSupportedException(A.UA.L(29400)); }
@@ -337,7 +337,7 @@ namespace Brivelin.CyCore.Serialization
     }
     public PreviewInfo CreatePreviewInfo(string file)
     {
-      return BrivelinFile.CreatePreviewInfo(file, CyFileType.PERSISTENT_SYMBOL);
+      return BrivelinFile.CreatePreviewInfo(file, CyFileType.Symbol);
     }
     public string Name
     {
