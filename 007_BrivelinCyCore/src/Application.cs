@@ -890,6 +890,13 @@ namespace Brivelin.CyCore
 			RegisterInternalBaseObjectType(typeof(BMeasureLine), typeof(BMeasure));
 		}
 		/// <summary>
+		/// A text of the core's hidden-string table, read through the same table as A.UA.L.
+		/// </summary>
+		internal static string GetId(int id)
+		{
+			return A.UA.L(id);
+		}
+		/// <summary>
 		/// returns the registered name of a base type
 		/// </summary>
 		/// <param name="baseObjectType">the base type</param>

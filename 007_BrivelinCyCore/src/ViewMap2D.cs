@@ -181,7 +181,7 @@ namespace Brivelin.CyCore
             PrintViewEventArgs printEvent = new PrintViewEventArgs(printDocument, this);
 
             // Alert for printing
-            printDocument.OnBeginPrint(printEvent);
+            printDocument.FireOnBeforePrintview(printEvent);
 			// A handler of OnBeginPrint can veto printing through returnValueAbort.
 			if(printEvent.returnValueAbort) return;
 
@@ -2024,8 +2024,8 @@ namespace Brivelin.CyCore
 		{
 			get
 			{
-				PolyTrafoView2D polyTrafoView2D = view as Brivelin.CyCore.V2D.View2DControl.PolyTrafoView2D;
-				if(polyTrafoView2D != null) return polyTrafoView2D.ViewControlX;
+				Brivelin.CyCore.V2D.View2DControl.TempView tempView = view as Brivelin.CyCore.V2D.View2DControl.TempView;
+				if(tempView != null) return tempView.Ctrl;
 				return view as System.Windows.Forms.Control;
 			}
 		}

@@ -188,7 +188,7 @@ namespace Brivelin.CyCore
 				return;
 			}
 			PrintViewEventArgs eventArgs = new PrintViewEventArgs( printDocument, this );
-			printDocument.OnPrintView( eventArgs );
+			printDocument.FireOnBeforePrintview( eventArgs );
 			if( eventArgs.returnValueAbort )
 			{
 				return;
@@ -1633,7 +1633,7 @@ namespace Brivelin.CyCore
 			raytraceRenderer.Resize( width, height );
 			raytraceRenderer.CopyBackgroundSettingsFrom( worldView );
 
-			RaytraceData raytraceProperties = null;
+			Brivelin.CyCore.Settings.RaytraceSettings raytraceProperties = null;
 			raytraceProperties = (viewFoil as BView3D).RaytraceProps;
 			raytraceProperties.ApplyToRenderer( raytraceRenderer );
 
@@ -1672,7 +1672,7 @@ namespace Brivelin.CyCore
 			raytraceRenderer.Resize( viewForm.ClientSize.Width, viewForm.ClientSize.Height );
 			raytraceRenderer.CopyBackgroundSettingsFrom( worldView );
 
-			RaytraceData raytraceProperties = null;
+			Brivelin.CyCore.Settings.RaytraceSettings raytraceProperties = null;
 			raytraceProperties = (viewFoil as BView3D).RaytraceProps;
 			raytraceProperties.ApplyToRenderer( raytraceRenderer );
 

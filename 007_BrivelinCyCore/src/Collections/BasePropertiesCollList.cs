@@ -1,5 +1,8 @@
 using System;
 using System.Collections;
+using System.Windows.Forms;
+
+using Brivelin.CyGUI.Base;
 
 using Brivelin.CyCore;
 
@@ -115,6 +118,21 @@ namespace Brivelin.CyCore.Collections
 			foreach (BaseProperties props in (ArrayList)this)
 				list.Add(props == null ? null : (BaseProperties)props.Clone());
 			return list;
+		}
+
+		/// <summary>
+		/// Shows the property objects in one page dialog (the list dialog, or the tree dialog
+		/// where the first one prefers it), as BaseObject.ShowDialog does.
+		/// </summary>
+		public DialogResult ShowDialog(IWin32Window owner)
+		{
+			DialogCreateFlags flags = DialogCreateFlags.HelpButton | DialogCreateFlags.Preview3DButton;
+			CyPageDialog pageDialog;
+			if (Count > 0 && this[0] != null && this[0].PreferedPageDialog == PageDialogType.TreeDialog)
+				pageDialog = new CyTreeDialog(flags);
+			else
+				pageDialog = new CyListDialog(flags);
+			return pageDialog.ShowDialog(owner, (IList)this);
 		}
 
 		private void SetParent(BaseProperties value)

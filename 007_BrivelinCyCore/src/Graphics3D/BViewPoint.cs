@@ -132,7 +132,7 @@ namespace Brivelin.CyCore.Graphics3D
 			args.PageDialog.Text = ResourceHelper.GetString("CyCore_TABLEEDIT_ViewPointPropertyPageCaption");
 			IList result = base.AddDialogPages(args);
 			// Set after the pages are added, so the dialog writes edits back into the data.
-			args.PageDialog.DataEventHandling = (PageEventHandlingType.UpdateData);
+			args.PageDialog.DataEventHandling = (PageEventHandlingType.EachDataObjectOnce);
 			return result;
 		}
 

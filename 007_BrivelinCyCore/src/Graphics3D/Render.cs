@@ -111,8 +111,8 @@ namespace Brivelin.CyCore.Graphics3D
         public override IList PreparePageDialog(CyDialogPageArgs args)
         {
             args.PageDialog.Text = ResourceHelper.GetString("Graphic3D.Render.PageTitle");
-            args.PageDialog.DataEventHandling = PageEventHandlingType.FireChangeEvent;
-            args.PageDialog.DefaultsEventHandling = PageEventHandlingType.FireChangeEvent;
+            args.PageDialog.DataEventHandling = PageEventHandlingType.EachDataObjectOnce;
+            args.PageDialog.DefaultsEventHandling = PageEventHandlingType.EachDataObjectOnce;
 
             return base.PreparePageDialog(args);
         }

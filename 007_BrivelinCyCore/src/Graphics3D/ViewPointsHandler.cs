@@ -41,8 +41,8 @@ namespace Brivelin.CyCore.Graphics3D {
     public override IList PreparePageDialog(CyDialogPageArgs args) {
       args.PageDialog.Text = ResourceHelper.GetString("ViewPointPreviews");
       // Data and default events are handled as for the parent dialog.
-      args.PageDialog.DataEventHandling = PageEventHandlingType.AsParent;
-      args.PageDialog.DefaultsEventHandling = PageEventHandlingType.AsParent;
+      args.PageDialog.DataEventHandling = PageEventHandlingType.SelectedPageDataParent;
+      args.PageDialog.DefaultsEventHandling = PageEventHandlingType.SelectedPageDataParent;
 
       return base.PreparePageDialog(args);
     }

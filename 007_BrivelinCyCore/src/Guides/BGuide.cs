@@ -690,7 +690,7 @@ namespace Brivelin.CyCore.Guides
 
             ((System.Windows.Forms.Control)args.PageDialog).Text = ResourceHelper.GetString("strUndoGuide");
             IList pageControls = AddDialogPages(args);
-            args.PageDialog.DataEventHandling = PageEventHandlingType.ValidateEvent | PageEventHandlingType.ApplyEvent;
+            args.PageDialog.DataEventHandling = PageEventHandlingType.OnButtonApply;
             return pageControls;
         }
 

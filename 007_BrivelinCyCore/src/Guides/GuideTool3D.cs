@@ -44,7 +44,7 @@ namespace Brivelin.CyCore.Guides
 			: base( doc, foil, undoText, null, ExclusiveMode.Exclusive, 3 )
 		{
 			// Properties of the Guide...
-			properties = (GuideProperties)Application.BaseProps.FindBaseProperties(typeof(BGuide), BaseProperties.ApplyModes.UseDefaults);
+			properties = (GuideProperties)Application.BaseProps.FindBaseProperties(typeof(BGuide), 0);
 			if (properties == null)
 			{
 				Logging.Log(this, A.UA.L(22887), A.UA.L(22914), LoggingType.Warning);

@@ -1708,7 +1708,7 @@ namespace Brivelin.CyCore.Measurement
       {
         args.PageDialog.Text = ResourceHelper.GetString("strInspectorText");
         IList newPages = AddDialogPages(args);
-        args.PageDialog.DataEventHandling = PageEventHandlingType.LOST_FOCUS | PageEventHandlingType.VALUE_CHANGE;
+        args.PageDialog.DataEventHandling = PageEventHandlingType.OnSelChangedApply;
         return newPages;
       }
       return null;

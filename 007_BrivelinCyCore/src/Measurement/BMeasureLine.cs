@@ -727,7 +727,7 @@ namespace Brivelin.CyCore.Measurement
                 return null;
             ((System.Windows.Forms.Control)args.PageDialog).Text = ResourceHelper.GetString("CyCoreAutoDimensioning");
             IList pages = AddDialogPages(args);
-            args.PageDialog.DataEventHandling = PageEventHandlingType.GlobalPageActive;
+            args.PageDialog.DataEventHandling = PageEventHandlingType.AllPages;
             return pages;
         }
         public Guid ParentGuid { get { return parentGuid; } }

@@ -1,3 +1,4 @@
+using Brivelin.PrilaZo.Serialization;
 
 namespace Brivelin.CyCore.Settings
 {

@@ -669,9 +669,9 @@ namespace Brivelin.CyCore.Text
             // provide data and default event handling interface to enable selective data handling
             IList pages = AddDialogPages (args);
             // Data and defaults both react to data changes and inside color changes.
-            args.PageDialog.DataEventHandling = PageEventHandlingType.DataChanged | PageEventHandlingType.ColorInside;
+            args.PageDialog.DataEventHandling = PageEventHandlingType.EachDataObjectOnce;
             // Defaults use the same handling as data.
-            args.PageDialog.DefaultsEventHandling = PageEventHandlingType.DataChanged | PageEventHandlingType.ColorInside;
+            args.PageDialog.DefaultsEventHandling = PageEventHandlingType.EachDataObjectOnce;
             // The pages come from AddDialogPages; only the event handling is set here.
             return pages;
         }

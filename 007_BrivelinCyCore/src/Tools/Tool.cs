@@ -1599,7 +1599,7 @@ namespace Brivelin.CyCore.Tools
          // cannot snap to itself.
          if (multiTool != null)
          {
-            foreach(IMultiSelectionModification mod in multiTool.MultiSelection)
+            foreach(MultiSelectionModification mod in multiTool.MultiSelection)
             {
                BConstructionalElement element = mod.TransformableObject as BConstructionalElement;
                if (element != null)

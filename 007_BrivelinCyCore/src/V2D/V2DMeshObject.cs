@@ -43,11 +43,11 @@ namespace Brivelin.CyCore.V2D
                 throw new BaseArgumentNullException("viewTrans is null.");
             }
             this.lineProperties = lineProperties ?? new LineProperties();
-            // removeAdjacentEdges is true only when ShowFaces is set; the non-occluded path
+            // removeAdjacentEdges is true only when MeshObjectsContour is set; the non-occluded path
             // ignores it.
-            this.removeAdjacentEdges = (ViewMan2D.Representation2D.ShowFaces == (reprFlags & ViewMan2D.Representation2D.ShowFaces));
+            this.removeAdjacentEdges = (ViewMan2D.Representation2D.MeshObjectsContour == (reprFlags & ViewMan2D.Representation2D.MeshObjectsContour));
 
-            if (ViewMan2D.Representation2D.ShowOccluded == (reprFlags & ViewMan2D.Representation2D.ShowOccluded))
+            if (ViewMan2D.Representation2D.MeshObjectsExact == (reprFlags & ViewMan2D.Representation2D.MeshObjectsExact))
             {
                 DecomposeSceneNodeOccluded(meshObject, meshPosition, viewTrans);
             }

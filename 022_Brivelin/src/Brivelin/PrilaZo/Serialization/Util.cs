@@ -10,6 +10,15 @@ namespace Brivelin.PrilaZo.Serialization
 	{
 		private	Util() {}
 
+		/// <summary>
+		/// stand-in: the hidden-string lookup behind these keys is in no file; gives the key back
+		/// as text ("#key").
+		/// </summary>
+		public	static	string	GetLoading(string key)
+		{
+			return "#" + key;
+		}
+
 		static IFormatter _Default;
 		public	static IFormatter	DefaultFormatter 
 		{

@@ -1,0 +1,49 @@
+using Brivelin.CyMath;
+using Brivelin.CyMath.Collections;
+using Brivelin.CyMath.Geo3D;
+using Brivelin.MeltaBex.Geometry;
+
+namespace Brivelin.MeltaBex
+{
+	/// <summary>
+	/// Divides a polygon (with holes) into triangles through the VertexTesselator (GLU); null
+	/// where the polygon has fewer than three points.
+	/// </summary>
+	public sealed class Tesselator
+	{
+		private Tesselator()
+		{
+		}
+
+		public static Triangle3List Tesselate(Poly3 poly)
+		{
+			return Tesselate(new Poly3Ex(poly));
+		}
+
+		public static Triangle3List Tesselate(Poly3Ex poly)
+		{
+			VertexArray vertices = new VertexArray();
+			for (int c = 0; c < poly.ContourCount; c++)
+			{
+				foreach (Vector3 p in poly.Contours[c].Points)
+				{
+					Vertex vertex = new Vertex();
+					vertex.x = p.x;
+					vertex.y = p.y;
+					vertex.z = p.z;
+					vertices.Add(ref vertex);
+				}
+			}
+			VertexArray tris = VertexTesselator.Tesselate(poly, vertices);
+			if (tris == null)
+				return null;
+			Triangle3List result = new Triangle3List();
+			for (int i = 0; i + 2 < tris.Count; i += 3)
+			{
+				Vertex a = tris.GetItem(i), b = tris.GetItem(i + 1), c = tris.GetItem(i + 2);
+				result.Add(new Triangle3(new Vector3(a.x, a.y, a.z), new Vector3(b.x, b.y, b.z), new Vector3(c.x, c.y, c.z)));
+			}
+			return result;
+		}
+	}
+}
