@@ -1,5 +1,7 @@
-// Stand-in for the report engine (namespace combit.Reporting): a print or export writes the project name, the
-// variables and the bound data to the output file (a text PDF for .pdf, else text); the designer is not there.
+// Stand-in for the report engine (namespace combit.Reporting): a print or export fills the project file (a text
+// template, see Template.cs) with the variables and the bound data and writes the result to the output file (a text
+// PDF for .pdf, else text with a form feed between pages); a new project (FileAlsoNew) that has no file yet gets the
+// project name, all variables and the data. The designer is not there.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -151,16 +153,16 @@ namespace combit.Reporting
 
         public void Print(LlProject project, string projectFile, bool showFileSelect, LlPrintMode mode, LlBoxType box, string boxTitle, bool showPrintOptions, string tempPath)
         {
-            Write(projectFile, Core.LlGetOptionString(LlOptionString.ExportFile));
+            Write(project, projectFile, Core.LlGetOptionString(LlOptionString.ExportFile));
         }
 
         public void Print(int userData, LlProject project, string projectFile, bool showFileSelect, LlPrintMode mode, LlBoxType box, IntPtr window, string boxTitle, bool showPrintOptions, string tempPath)
         {
             DefinePrintOptions?.Invoke(this, EventArgs.Empty);
-            Write(projectFile, Core.LlGetOptionString(LlOptionString.ExportFile));
+            Write(project, projectFile, Core.LlGetOptionString(LlOptionString.ExportFile));
         }
 
-        public void Export(ExportConfiguration config) { Write(config.ProjectFile, config.ExportFile); }
+        public void Export(ExportConfiguration config) { Write(LlProject.List, config.ProjectFile, config.ExportFile); }
 
         /// <summary>The report designer is not part of the stand-in.</summary>
         public void Design(int userData, IntPtr window, string title, LlProject project, string projectFile, bool showFileSelect)
@@ -175,11 +177,23 @@ namespace combit.Reporting
             MessageBox.Show("The report designer is not available.", "Report", MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
 
-        /// <summary>Writes project, variables and data to the output file; no output file means no output.</summary>
-        private void Write(string projectFile, string outputFile)
+        /// <summary>Fills the project file and writes the pages to the output file; no output file means no output.</summary>
+        private void Write(LlProject project, string projectFile, string outputFile)
         {
             AutoDefineNewPage?.Invoke(this, new AutoDefineNewPageEventArgs(false));
             if (string.IsNullOrEmpty(outputFile)) throw new ListLabelException("No output file given.");
+            List<string> lines;
+            if (!string.IsNullOrEmpty(projectFile) && File.Exists(projectFile)) lines = Template.Fill(File.ReadAllLines(projectFile), Variables, dataSource);
+            else if ((project & LlProject.FileAlsoNew) != 0) lines = Dump(projectFile);
+            else throw new ListLabelException("Project file not found: " + projectFile);
+            var dir = Path.GetDirectoryName(outputFile);
+            if (!string.IsNullOrEmpty(dir)) Directory.CreateDirectory(dir);
+            if (outputFile.EndsWith(".pdf", StringComparison.OrdinalIgnoreCase)) PdfEngine.TextPdf.Write(outputFile, lines);
+            else File.WriteAllText(outputFile, string.Join("\f", Template.Pages(lines).ConvertAll(p => string.Join(Environment.NewLine, p))));
+        }
+
+        private List<string> Dump(string projectFile)
+        {
             var lines = new List<string> { "Report: " + Path.GetFileName(projectFile ?? ""), "" };
             foreach (var v in Variables) lines.Add(v.Key + ": " + v.Value);
             if (dataSource != null)
@@ -189,13 +203,10 @@ namespace combit.Reporting
                 if (dataSource is IEnumerable rows && !(dataSource is string))
                     foreach (var row in rows) lines.Add("  " + Describe(row));
             }
-            var dir = Path.GetDirectoryName(outputFile);
-            if (!string.IsNullOrEmpty(dir)) Directory.CreateDirectory(dir);
-            if (outputFile.EndsWith(".pdf", StringComparison.OrdinalIgnoreCase)) PdfEngine.TextPdf.Write(outputFile, lines);
-            else File.WriteAllLines(outputFile, lines);
+            return lines;
         }
 
-        private static string Describe(object row)
+        internal static string Describe(object row)
         {
             if (row == null) return "";
             var parts = new List<string>();
@@ -213,7 +224,7 @@ namespace combit.Reporting
     {
         private readonly string file;
         public PreviewFile(string fileName, bool readOnly) { file = fileName; }
-        public void Append(string other) { if (File.Exists(other) && File.Exists(file)) File.AppendAllText(file, File.ReadAllText(other)); }
+        public void Append(string other) { if (File.Exists(other) && File.Exists(file)) File.AppendAllText(file, "\f" + File.ReadAllText(other)); }
         public void Close() { }
         public void Dispose() { }
     }
@@ -246,7 +257,8 @@ namespace combit.Reporting
         public LlButtonState ZoomTimes2 { get; set; }
     }
 
-    /// <summary>The preview area: a panel; the stand-in prints to files, so it shows nothing.</summary>
+    /// <summary>The preview area: a panel; the stand-in prints to files, so it shows nothing but counts the pages of
+    /// the file given (pages of a printed file are split by form feeds).</summary>
     public class ListLabelPreviewControl : Panel
     {
         public ListLabelPreviewControl() { }
@@ -256,7 +268,7 @@ namespace combit.Reporting
         public bool ForceReadOnly { get; set; }
         public bool ShowThumbnails { get; set; }
         public string FileName { get; set; }
-        public int PageCount { get { return 0; } }
+        public int PageCount { get { return File.Exists(FileName) ? File.ReadAllText(FileName).Split('\f').Length : 0; } }
         public bool ShowToolbar { get; set; }
         public bool SlideshowMode { get; set; }
         public ToolbarButtons ToolbarButtons { get; } = new ToolbarButtons();

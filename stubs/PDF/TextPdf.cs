@@ -9,7 +9,7 @@ namespace PdfEngine
 {
     public static class TextPdf
     {
-        private const int LinesPerPage = 60;
+        public const int LinesPerPage = 60;
 
         public static void Write(string fileName, IList<string> lines)
         {

@@ -5,8 +5,8 @@ Namespace My
 
     ''' <summary>
     ''' The settings the program reads that the other settings files lack: the language (1 German, 2 English,
-    ''' 3 Polish), and captions and messages that hold their own name as value (MySprache returns a text
-    ''' without "|" unchanged for every language).
+    ''' 3 Polish), and captions and messages, each in the format of the settings beside it ("German|English|3|..|8|"),
+    ''' its words made from its name.
     ''' </summary>
     Partial Friend NotInheritable Class MySettings
 
@@ -24,7 +24,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Berechnungsart_0")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Berechnungsart 0|Calculation type 0|3|4|5|6|7|8|")>  _
         Public Property Berechnungsart_0() As String
             Get
                 Return CType(Me("Berechnungsart_0"),String)
@@ -36,7 +36,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Berechnungsart_1")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Berechnungsart 1|Calculation type 1|3|4|5|6|7|8|")>  _
         Public Property Berechnungsart_1() As String
             Get
                 Return CType(Me("Berechnungsart_1"),String)
@@ -48,7 +48,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Berechnungsart_2")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Berechnungsart 2|Calculation type 2|3|4|5|6|7|8|")>  _
         Public Property Berechnungsart_2() As String
             Get
                 Return CType(Me("Berechnungsart_2"),String)
@@ -60,7 +60,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Berechnungsart_3")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Berechnungsart 3|Calculation type 3|3|4|5|6|7|8|")>  _
         Public Property Berechnungsart_3() As String
             Get
                 Return CType(Me("Berechnungsart_3"),String)
@@ -72,7 +72,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Berechnungsart_4")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Berechnungsart 4|Calculation type 4|3|4|5|6|7|8|")>  _
         Public Property Berechnungsart_4() As String
             Get
                 Return CType(Me("Berechnungsart_4"),String)
@@ -84,7 +84,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Berechnungsart_5")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Berechnungsart 5|Calculation type 5|3|4|5|6|7|8|")>  _
         Public Property Berechnungsart_5() As String
             Get
                 Return CType(Me("Berechnungsart_5"),String)
@@ -96,7 +96,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Berechnungsart_6")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Berechnungsart 6|Calculation type 6|3|4|5|6|7|8|")>  _
         Public Property Berechnungsart_6() As String
             Get
                 Return CType(Me("Berechnungsart_6"),String)
@@ -108,7 +108,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Allgemeines")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Allgemeines|General|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Allgemeines() As String
             Get
                 Return CType(Me("Beschriftung_Allgemeines"),String)
@@ -120,7 +120,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Art")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Art|Type|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Art() As String
             Get
                 Return CType(Me("Beschriftung_Art"),String)
@@ -132,7 +132,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Bauelemente")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Bauelemente|Building elements|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Bauelemente() As String
             Get
                 Return CType(Me("Beschriftung_Bauelemente"),String)
@@ -144,7 +144,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Beenden")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Beenden|Exit|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Beenden() As String
             Get
                 Return CType(Me("Beschriftung_Beenden"),String)
@@ -156,7 +156,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Berechnungen")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Berechnungen|Calculations|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Berechnungen() As String
             Get
                 Return CType(Me("Beschriftung_Berechnungen"),String)
@@ -168,7 +168,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Bericht")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Bericht|Report|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Bericht() As String
             Get
                 Return CType(Me("Beschriftung_Bericht"),String)
@@ -180,7 +180,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Daten_Laden")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Daten laden|Load data|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Daten_Laden() As String
             Get
                 Return CType(Me("Beschriftung_Daten_Laden"),String)
@@ -192,7 +192,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Daten_Speichern")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Daten speichern|Save data|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Daten_Speichern() As String
             Get
                 Return CType(Me("Beschriftung_Daten_Speichern"),String)
@@ -204,7 +204,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Daten_Speichern_unter")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Daten speichern unter|Save data as|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Daten_Speichern_unter() As String
             Get
                 Return CType(Me("Beschriftung_Daten_Speichern_unter"),String)
@@ -216,7 +216,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Deutsch")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Deutsch|German|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Deutsch() As String
             Get
                 Return CType(Me("Beschriftung_Deutsch"),String)
@@ -228,7 +228,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Dokumentenfehler")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Dokumentenfehler|Document error|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Dokumentenfehler() As String
             Get
                 Return CType(Me("Beschriftung_Dokumentenfehler"),String)
@@ -240,7 +240,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Drucken")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Drucken|Print|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Drucken() As String
             Get
                 Return CType(Me("Beschriftung_Drucken"),String)
@@ -252,7 +252,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Englisch")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Englisch|English|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Englisch() As String
             Get
                 Return CType(Me("Beschriftung_Englisch"),String)
@@ -264,7 +264,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Fehler")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Fehler|Error|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Fehler() As String
             Get
                 Return CType(Me("Beschriftung_Fehler"),String)
@@ -276,7 +276,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Fehlernummer")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Fehlernummer|Error number|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Fehlernummer() As String
             Get
                 Return CType(Me("Beschriftung_Fehlernummer"),String)
@@ -288,7 +288,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Firmendaten")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Firmendaten|Company data|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Firmendaten() As String
             Get
                 Return CType(Me("Beschriftung_Firmendaten"),String)
@@ -300,7 +300,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Handbuch")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Handbuch|Manual|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Handbuch() As String
             Get
                 Return CType(Me("Beschriftung_Handbuch"),String)
@@ -312,7 +312,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Hilfe")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Hilfe|Help|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Hilfe() As String
             Get
                 Return CType(Me("Beschriftung_Hilfe"),String)
@@ -324,7 +324,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Importieren")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Importieren|Import|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Importieren() As String
             Get
                 Return CType(Me("Beschriftung_Importieren"),String)
@@ -336,7 +336,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Info")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Info|Info|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Info() As String
             Get
                 Return CType(Me("Beschriftung_Info"),String)
@@ -348,7 +348,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Laenge")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Länge|Length|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Laenge() As String
             Get
                 Return CType(Me("Beschriftung_Laenge"),String)
@@ -360,7 +360,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Lizenzdatei_einlesen")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Lizenzdatei einlesen|Read licence file|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Lizenzdatei_einlesen() As String
             Get
                 Return CType(Me("Beschriftung_Lizenzdatei_einlesen"),String)
@@ -372,7 +372,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_MDI_schliessen")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Alle Fenster schließen|Close all windows|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_MDI_schliessen() As String
             Get
                 Return CType(Me("Beschriftung_MDI_schliessen"),String)
@@ -384,7 +384,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Manuell")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Manuell|Manual entry|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Manuell() As String
             Get
                 Return CType(Me("Beschriftung_Manuell"),String)
@@ -396,7 +396,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Name")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Name|Name|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Name() As String
             Get
                 Return CType(Me("Beschriftung_Name"),String)
@@ -408,7 +408,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Neu")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Neu|New|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Neu() As String
             Get
                 Return CType(Me("Beschriftung_Neu"),String)
@@ -420,7 +420,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Polnisch")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Polnisch|Polish|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Polnisch() As String
             Get
                 Return CType(Me("Beschriftung_Polnisch"),String)
@@ -432,7 +432,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Position")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Position|Position|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Position() As String
             Get
                 Return CType(Me("Beschriftung_Position"),String)
@@ -444,7 +444,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Positionsbezeichnung")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Positionsbezeichnung|Position designation|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Positionsbezeichnung() As String
             Get
                 Return CType(Me("Beschriftung_Positionsbezeichnung"),String)
@@ -456,7 +456,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Projektdaten")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Projektdaten|Project data|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Projektdaten() As String
             Get
                 Return CType(Me("Beschriftung_Projektdaten"),String)
@@ -468,7 +468,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Randbedingungen")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Randbedingungen|Boundary conditions|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Randbedingungen() As String
             Get
                 Return CType(Me("Beschriftung_Randbedingungen"),String)
@@ -480,7 +480,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Software")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Software|Software|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Software() As String
             Get
                 Return CType(Me("Beschriftung_Software"),String)
@@ -492,7 +492,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Sprache")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Sprache|Language|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Sprache() As String
             Get
                 Return CType(Me("Beschriftung_Sprache"),String)
@@ -504,7 +504,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Textzeile")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Textzeile|Text line|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Textzeile() As String
             Get
                 Return CType(Me("Beschriftung_Textzeile"),String)
@@ -516,7 +516,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Uebersicht_WB")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Übersicht Wärmebrücken|Thermal bridges overview|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Uebersicht_WB() As String
             Get
                 Return CType(Me("Beschriftung_Uebersicht_WB"),String)
@@ -528,7 +528,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Versionsinfo")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Versionsinfo|Version info|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Versionsinfo() As String
             Get
                 Return CType(Me("Beschriftung_Versionsinfo"),String)
@@ -540,7 +540,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Vorbemerkung")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Vorbemerkung|Preliminary remark|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Vorbemerkung() As String
             Get
                 Return CType(Me("Beschriftung_Vorbemerkung"),String)
@@ -552,7 +552,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Beschriftung_Wert")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Wert|Value|3|4|5|6|7|8|")>  _
         Public Property Beschriftung_Wert() As String
             Get
                 Return CType(Me("Beschriftung_Wert"),String)
@@ -564,7 +564,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Meldung_Datensatz_unvollstaendig")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Der Datensatz ist unvollständig.|The data record is incomplete.|3|4|5|6|7|8|")>  _
         Public Property Meldung_Datensatz_unvollstaendig() As String
             Get
                 Return CType(Me("Meldung_Datensatz_unvollstaendig"),String)
@@ -576,7 +576,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Meldung_Fehler")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Es ist ein Fehler aufgetreten.|An error has occurred.|3|4|5|6|7|8|")>  _
         Public Property Meldung_Fehler() As String
             Get
                 Return CType(Me("Meldung_Fehler"),String)
@@ -588,7 +588,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Meldung_Handbuch")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Das Handbuch wurde nicht gefunden.|The manual was not found.|3|4|5|6|7|8|")>  _
         Public Property Meldung_Handbuch() As String
             Get
                 Return CType(Me("Meldung_Handbuch"),String)
@@ -600,7 +600,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Meldung_Pruefung_1")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Es wurden|In total|3|4|5|6|7|8|")>  _
         Public Property Meldung_Pruefung_1() As String
             Get
                 Return CType(Me("Meldung_Pruefung_1"),String)
@@ -612,7 +612,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Meldung_Pruefung_2")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Wärmebrücken geprüft.|thermal bridges were checked.|3|4|5|6|7|8|")>  _
         Public Property Meldung_Pruefung_2() As String
             Get
                 Return CType(Me("Meldung_Pruefung_2"),String)
@@ -624,7 +624,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Meldung_Pruefung_3")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Es wurden keine Fehler gefunden.|No errors were found.|3|4|5|6|7|8|")>  _
         Public Property Meldung_Pruefung_3() As String
             Get
                 Return CType(Me("Meldung_Pruefung_3"),String)
@@ -636,7 +636,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Meldung_Pruefung_4")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Fehlende Dateien:|Missing files:|3|4|5|6|7|8|")>  _
         Public Property Meldung_Pruefung_4() As String
             Get
                 Return CType(Me("Meldung_Pruefung_4"),String)
@@ -648,7 +648,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Meldung_Pruefung_5")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute(".|.|3|4|5|6|7|8|")>  _
         Public Property Meldung_Pruefung_5() As String
             Get
                 Return CType(Me("Meldung_Pruefung_5"),String)
@@ -660,7 +660,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Meldung_Pruefung_6")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Bitte prüfen Sie die Wärmebrücken.|Please check the thermal bridges.|3|4|5|6|7|8|")>  _
         Public Property Meldung_Pruefung_6() As String
             Get
                 Return CType(Me("Meldung_Pruefung_6"),String)
@@ -672,7 +672,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Text_Psi_Wert")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Psi-Wert|Psi value|3|4|5|6|7|8|")>  _
         Public Property Text_Psi_Wert() As String
             Get
                 Return CType(Me("Text_Psi_Wert"),String)
@@ -684,7 +684,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("Text_Waermebruecke")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Wärmebrücke|Thermal bridge|3|4|5|6|7|8|")>  _
         Public Property Text_Waermebruecke() As String
             Get
                 Return CType(Me("Text_Waermebruecke"),String)
