@@ -2,7 +2,7 @@
 // stands, {Name} replaced by the variable Name or else by the field Name of the first bound row (the rows come
 // as variables, AutoMasterMode AsVariables). A line "[Table] text" prints once a row: [] for each bound row,
 // [Name] for each row of the list field Name of the bound rows; there {Name} is the row's field first. Lines
-// starting with ';' are comments. Pages hold PdfEngine.TextPdf.LinesPerPage lines.
+// starting with ';' are comments. Long lines wrap; pages hold PdfEngine.TextPdf.LinesPerPage lines.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -13,6 +13,8 @@ namespace combit.Reporting
 {
     internal static class Template
     {
+        /// <summary>Characters a line of the A4 page holds in the 10 pt font of PdfEngine.TextPdf.</summary>
+        private const int Width = 100;
         private static readonly Regex Placeholder = new Regex(@"\{([^{}]+)\}");
 
         public static List<string> Fill(string[] template, VariableCollection variables, object data)
@@ -46,10 +48,21 @@ namespace combit.Reporting
             return lines;
         }
 
-        /// <summary>A value of several lines prints as several lines.</summary>
+        /// <summary>A value of several lines prints as several lines; a line wider than the page wraps at a space.</summary>
         private static void Add(List<string> lines, string text)
         {
-            lines.AddRange(text.Replace("\r\n", "\n").Replace('\r', '\n').Split('\n'));
+            foreach (var line in text.Replace("\r\n", "\n").Replace('\r', '\n').Split('\n'))
+            {
+                string rest = line;
+                while (rest.Length > Width)
+                {
+                    int cut = rest.LastIndexOf(' ', Width);
+                    if (cut <= 0) cut = Width;
+                    lines.Add(rest.Substring(0, cut));
+                    rest = rest.Substring(cut).TrimStart();
+                }
+                lines.Add(rest);
+            }
         }
 
         /// <summary>The lines page by page.</summary>

@@ -692,7 +692,7 @@ Namespace My.Resources
         Friend ReadOnly Property Kein_Bild() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Kein_Bild", resourceCulture)
-                Return CType(obj,System.Drawing.Bitmap)
+                Return If(CType(obj,System.Drawing.Bitmap), New System.Drawing.Bitmap(16, 16))
             End Get
         End Property
         
@@ -752,7 +752,7 @@ Namespace My.Resources
         Friend ReadOnly Property Material() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Material", resourceCulture)
-                Return CType(obj,System.Drawing.Bitmap)
+                Return If(CType(obj,System.Drawing.Bitmap), New System.Drawing.Bitmap(16, 16))
             End Get
         End Property
         
