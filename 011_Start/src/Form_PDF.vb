@@ -17,7 +17,7 @@ Public Class Form_PDF
         Datei = Dateiname
         Text = Path.GetFileName(Dateiname)
         ClientSize = New Size(520, 140)
-        StartPosition = FormStartPosition.CenterParent
+        StartPosition = FormStartPosition.CenterScreen
         FormBorderStyle = FormBorderStyle.FixedDialog
         MinimizeBox = False
         MaximizeBox = False

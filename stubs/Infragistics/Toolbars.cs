@@ -442,6 +442,9 @@ namespace Infragistics.Win.UltraWinToolbars
 
         private SharedProps SharedOf(ToolBase t) { return (manager.Tools[t.Key] ?? t).SharedPropsInternal; }
 
+        /// <summary>A pop-up placed on a ribbon group or menu shows the tools of the manager's tool of its key.</summary>
+        private PopupMenuTool RootOf(PopupMenuTool popup) { return manager.Tools[popup.Key] as PopupMenuTool ?? popup; }
+
         private void AddMenuItems(ToolStripItemCollection items, ToolsCollection tools)
         {
             foreach (var t in tools)
@@ -449,7 +452,7 @@ namespace Infragistics.Win.UltraWinToolbars
                 var shared = SharedOf(t);
                 if (!shared.Visible) continue;
                 var item = new ToolStripMenuItem(shared.Caption, ImageOf(shared, false)) { Enabled = shared.Enabled };
-                if (t is PopupMenuTool popup) AddMenuItems(item.DropDownItems, popup.Tools);
+                if (t is PopupMenuTool popup) AddMenuItems(item.DropDownItems, RootOf(popup).Tools);
                 else { var tool = t; item.Click += (s, e) => manager.OnToolClick(tool); }
                 items.Add(item);
             }
@@ -486,7 +489,7 @@ namespace Infragistics.Win.UltraWinToolbars
                 if (t is PopupMenuTool popup)
                 {
                     var cm = new ContextMenuStrip();
-                    AddMenuItems(cm.Items, popup.Tools);
+                    AddMenuItems(cm.Items, RootOf(popup).Tools);
                     b.Click += (s, e) => cm.Show(b, new Point(0, b.Height));
                 }
                 else b.Click += (s, e) => manager.OnToolClick(tool);
