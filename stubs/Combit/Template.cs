@@ -14,7 +14,7 @@ namespace combit.Reporting
     internal static class Template
     {
         /// <summary>Characters a line of the A4 page holds in the 10 pt font of PdfEngine.TextPdf.</summary>
-        private const int Width = 100;
+        private const int Width = 80;
         private static readonly Regex Placeholder = new Regex(@"\{([^{}]+)\}");
 
         public static List<string> Fill(string[] template, VariableCollection variables, object data)
