@@ -206,7 +206,7 @@ namespace combit.Reporting
             return lines;
         }
 
-        internal static string Describe(object row)
+        private static string Describe(object row)
         {
             if (row == null) return "";
             var parts = new List<string>();
