@@ -79,11 +79,18 @@ namespace combit.Reporting
             return Placeholder.Replace(text, m =>
             {
                 string name = m.Groups[1].Value;
-                if (!rowFirst && vars.TryGetValue(name, out var v)) return v;
+                if (!rowFirst && vars.TryGetValue(name, out var v)) return Plain(v);
                 object field = Field(row, name);
-                if (field != null && !(field is IEnumerable && !(field is string))) return Convert.ToString(field, CultureInfo.CurrentCulture);
-                return vars.TryGetValue(name, out v) ? v : "";
+                if (field != null && !(field is IEnumerable && !(field is string))) return Plain(Convert.ToString(field, CultureInfo.CurrentCulture));
+                return vars.TryGetValue(name, out v) ? Plain(v) : "";
             });
+        }
+
+        /// <summary>A rich text value prints as its text.</summary>
+        private static string Plain(string value)
+        {
+            if (value == null || !value.StartsWith("{\\rtf")) return value;
+            using (var box = new System.Windows.Forms.RichTextBox { Rtf = value }) return box.Text;
         }
 
         private static object Field(object row, string name)
