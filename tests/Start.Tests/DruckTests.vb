@@ -99,6 +99,30 @@ Public Class DruckTests
     End Sub
 
     <Fact>
+    Public Sub Die_Auswahl_gilt_beim_naechsten_Drucken_wieder()
+        Dim Ordner = Projekt_laden()
+        Drucken("PD", "DN")
+        Dim Auswahl = CType(Feld(New Start.Form_Drucken(), "_ListView_Auswahl"), ListView)
+        Assert.Equal({"PD", "DN"}, Auswahl.Items.Cast(Of ListViewItem)().Where(Function(E) E.Checked).Select(Function(E) CStr(E.Tag)))
+        Directory.Delete(Ordner, True)
+    End Sub
+
+    <Fact>
+    Public Sub Auf_Englisch_druckt_es_mit_den_englischen_Vorlagen()
+        Dim Ordner = Projekt_laden()
+        Dim Settings = App.GetType("My.MySettings", True).GetProperty("Default", Alle).GetValue(Nothing)
+        Settings.GetType().GetProperty("Sprache").SetValue(Settings, 2)
+        Try
+            Dim Druck = Drucken("PD")
+            Assert.Contains("EQUIVALENCE CHECK", File.ReadAllText(CType(Feld(Druck, "Datei_Ausgabe"), String())(0)))
+            Assert.Equal("Project data", CType(Feld(Druck, "Datei_Bezeichnung"), String())(2))
+        Finally
+            Settings.GetType().GetProperty("Sprache").SetValue(Settings, 1)
+        End Try
+        Directory.Delete(Ordner, True)
+    End Sub
+
+    <Fact>
     Public Sub Zwei_einseitige_PDFs_ergeben_zwei_Seiten_und_zwei_Lesezeichen()
         Dim Ordner As String = Path.Combine(Path.GetTempPath(), "Start.DruckTests-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Ordner)
