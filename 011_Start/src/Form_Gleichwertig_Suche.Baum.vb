@@ -58,9 +58,22 @@ Partial Public Class Form_Gleichwertig_Suche
         Return n
     End Function
 
-    Private Sub BauteilTree_NodeClick(ByVal sender As Object, ByVal e As DevComponents.AdvTree.TreeNodeMouseEventArgs) _
-    Handles BauteilTreeInnenwand.NodeClick, BauteilTreeMonolitisch.NodeClick, BauteilTreeAussengedaemmt.NodeClick, BauteilTreeZweischalig.NodeClick, BauteilTreeHolzbauweise.NodeClick
+    ''' <summary>
+    ''' Selecting a node shows its detail; the section node (no folder) clears the texts.
+    ''' </summary>
+    Private Sub BauteilTree_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) _
+    Handles BauteilTreeInnenwand.SelectedIndexChanged, BauteilTreeMonolitisch.SelectedIndexChanged, BauteilTreeAussengedaemmt.SelectedIndexChanged, BauteilTreeZweischalig.SelectedIndexChanged, BauteilTreeHolzbauweise.SelectedIndexChanged
+        Dim Knoten As DevComponents.AdvTree.Node = CType(sender, DevComponents.AdvTree.AdvTree).SelectedNode
+        If Knoten IsNot Nothing Then Call BauteilTree_Auswerten(Knoten.Name)
+    End Sub
+
+    ''' <summary>
+    ''' A double-click shows the node's detail and inserts it as Button_OK does.
+    ''' </summary>
+    Private Sub BauteilTree_NodeDoubleClick(ByVal sender As Object, ByVal e As DevComponents.AdvTree.TreeNodeMouseEventArgs) _
+    Handles BauteilTreeInnenwand.NodeDoubleClick, BauteilTreeMonolitisch.NodeDoubleClick, BauteilTreeAussengedaemmt.NodeDoubleClick, BauteilTreeZweischalig.NodeDoubleClick, BauteilTreeHolzbauweise.NodeDoubleClick
         Call BauteilTree_Auswerten(e.Node.Name)
+        Call Button_OK_Click(Button_OK, EventArgs.Empty)
     End Sub
 
     ''' <summary>
@@ -73,7 +86,7 @@ Partial Public Class Form_Gleichwertig_Suche
             If Verzeichnis <> "" Then
                 VB_Verzeichnis_WB = Verzeichnis
 
-                PictureBox1.Image = Image.FromFile(My.Application.Info.DirectoryPath & "\Katalog2019\DIN\" & VB_Verzeichnis_WB & "\Bild-1.gif")
+                PictureBox1.Image = Image.FromFile(My.Application.Info.DirectoryPath & "/Katalog2019/DIN/" & VB_Verzeichnis_WB & "/Bild-1.gif")
 
                 For b = 1 To 500
                     With VB_NavLabel(b)

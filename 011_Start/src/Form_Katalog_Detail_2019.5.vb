@@ -212,9 +212,9 @@ Partial Public Class Form_Katalog_Detail_2019
 
         ' All three pictures come from the same catalogue folder of the current thermal bridge, as
         ' Bild-1 to Bild-3.gif.
-        UltraPictureBox1.Image = System.Drawing.Bitmap.FromFile(My.Application.Info.DirectoryPath & "\Katalog2019\DIN\" & VB_Waermebruecke(Form_Guid_Nr).Katalog.Verzeichnis & "\Bild-1.gif")
-        UltraPictureBox2.Image = System.Drawing.Bitmap.FromFile(My.Application.Info.DirectoryPath & "\Katalog2019\DIN\" & VB_Waermebruecke(Form_Guid_Nr).Katalog.Verzeichnis & "\Bild-2.gif")
-        UltraPictureBox3.Image = System.Drawing.Bitmap.FromFile(My.Application.Info.DirectoryPath & "\Katalog2019\DIN\" & VB_Waermebruecke(Form_Guid_Nr).Katalog.Verzeichnis & "\Bild-3.gif")
+        UltraPictureBox1.Image = System.Drawing.Bitmap.FromFile(My.Application.Info.DirectoryPath & "/Katalog2019/DIN/" & VB_Waermebruecke(Form_Guid_Nr).Katalog.Verzeichnis & "/Bild-1.gif")
+        UltraPictureBox2.Image = System.Drawing.Bitmap.FromFile(My.Application.Info.DirectoryPath & "/Katalog2019/DIN/" & VB_Waermebruecke(Form_Guid_Nr).Katalog.Verzeichnis & "/Bild-2.gif")
+        UltraPictureBox3.Image = System.Drawing.Bitmap.FromFile(My.Application.Info.DirectoryPath & "/Katalog2019/DIN/" & VB_Waermebruecke(Form_Guid_Nr).Katalog.Verzeichnis & "/Bild-3.gif")
 
     End Sub
 

@@ -429,10 +429,10 @@ Public Class Form_Katalog_GWN_Detail
             Baustoffe_Fuellen()
 
             ' Bilder
-            UltraPictureBox1.Image = Image.FromFile(My.Application.Info.DirectoryPath & "\Gleichwertigkeitsnachweis\" & Verzeichnis & "\Bild-1.gif")
-            UltraPictureBox2.Image = Image.FromFile(My.Application.Info.DirectoryPath & "\Gleichwertigkeitsnachweis\" & Verzeichnis & "\Bild-2.gif")
-            UltraPictureBox3.Image = Image.FromFile(My.Application.Info.DirectoryPath & "\Gleichwertigkeitsnachweis\" & Verzeichnis & "\Bild-3.gif")
-            UltraPictureBox4.Image = Image.FromFile(My.Application.Info.DirectoryPath & "\Gleichwertigkeitsnachweis\" & Verzeichnis & "\Bild-0.gif")
+            UltraPictureBox1.Image = Image.FromFile(My.Application.Info.DirectoryPath & "/Gleichwertigkeitsnachweis/" & Verzeichnis & "/Bild-1.gif")
+            UltraPictureBox2.Image = Image.FromFile(My.Application.Info.DirectoryPath & "/Gleichwertigkeitsnachweis/" & Verzeichnis & "/Bild-2.gif")
+            UltraPictureBox3.Image = Image.FromFile(My.Application.Info.DirectoryPath & "/Gleichwertigkeitsnachweis/" & Verzeichnis & "/Bild-3.gif")
+            UltraPictureBox4.Image = Image.FromFile(My.Application.Info.DirectoryPath & "/Gleichwertigkeitsnachweis/" & Verzeichnis & "/Bild-0.gif")
 
         Catch ex As Exception
             MsgBox(ex.Message)

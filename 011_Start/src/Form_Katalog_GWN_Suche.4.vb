@@ -51,13 +51,13 @@ Partial Public Class Form_Katalog_GWN_Suche
 
                 ' Verzeichnis names a subfolder of the Gleichwertigkeitsnachweis folder next to
                 ' the application, and that subfolder holds Bild-0.gif.
-                Dim VBPfad As String = My.Application.Info.DirectoryPath & "\Gleichwertigkeitsnachweis\" & VB_Verzeichnis_WB
+                Dim VBPfad As String = My.Application.Info.DirectoryPath & "/Gleichwertigkeitsnachweis/" & VB_Verzeichnis_WB
 
                 '************************************************************************************************
                 '* Kopfdaten eintragen                                                                           *
                 '************************************************************************************************
 
-                PictureBox1.Image = Image.FromFile(VBPfad & "\Bild-0.gif")
+                PictureBox1.Image = Image.FromFile(VBPfad & "/Bild-0.gif")
 
 
                 ' Only indices 1 to 500 are scanned, so VB_NavLabel must reach at least index 500

@@ -43,5 +43,15 @@ Partial Public Class Form_Katalog_GWN_Suche
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Selecting a node shows its detail before Button_Einfuegen or a double-click inserts it; the
+    ''' section node (no folder) clears the texts.
+    ''' </summary>
+    Private Sub BauteilTree_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) _
+    Handles BauteilTreeInnenwand.SelectedIndexChanged, BauteilTreeMonolitisch.SelectedIndexChanged, BauteilTreeAussengedaemmt.SelectedIndexChanged, BauteilTreeZweischalig.SelectedIndexChanged, BauteilTreeHolzbauweise.SelectedIndexChanged
+        Dim Knoten As DevComponents.AdvTree.Node = CType(sender, DevComponents.AdvTree.AdvTree).SelectedNode
+        If Knoten IsNot Nothing Then Call BauteilTree_Auswerten(Knoten.Name)
+    End Sub
+
 End Class
 End Namespace
