@@ -71,7 +71,7 @@ Partial Class Form_Katalog_GWN_Detail
         Me.Symbol_1 = New DevComponents.DotNetBar.Controls.SymbolBox()
         Me.Symbol_3 = New DevComponents.DotNetBar.Controls.SymbolBox()
         Me.Symbol_2 = New DevComponents.DotNetBar.Controls.SymbolBox()
-        Me.HTMLKatalogwerte = New System.Windows.Forms.WebBrowser()
+        Me.HTMLKatalogwerte = New WebBrowser()
         Me.UltraPictureBox4 = New Infragistics.Win.UltraWinEditors.UltraPictureBox()
         Me.ListView_Konstruktion = New System.Windows.Forms.ListView()
         Me.Nr = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
@@ -1104,7 +1104,7 @@ Partial Class Form_Katalog_GWN_Detail
     Friend WithEvents Nr As System.Windows.Forms.ColumnHeader
     Friend WithEvents Bezeichnung As System.Windows.Forms.ColumnHeader
     Friend WithEvents Lambda As System.Windows.Forms.ColumnHeader
-    Friend WithEvents HTMLKatalogwerte As System.Windows.Forms.WebBrowser
+    Friend WithEvents HTMLKatalogwerte As WebBrowser
     Friend WithEvents Panel4 As System.Windows.Forms.Panel
     Friend WithEvents Symbol_1 As DevComponents.DotNetBar.Controls.SymbolBox
     Friend WithEvents Symbol_3 As DevComponents.DotNetBar.Controls.SymbolBox

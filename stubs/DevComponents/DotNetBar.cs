@@ -201,7 +201,8 @@ namespace DevComponents.DotNetBar
         public Font TabFont { get; set; }
         public Font SelectedTabFont { get; set; }
         public bool ReorderTabsEnabled { get; set; }
-        public int SelectedTabIndex { get { return SelectedIndex; } set { if (value < TabCount) SelectedIndex = value; } }
+        /// <summary>-1 (no tab) is not passed on: Mono's TabControl would leave the first page showing under every other.</summary>
+        public int SelectedTabIndex { get { return SelectedIndex; } set { if (value >= 0 && value < TabCount) SelectedIndex = value; } }
     }
 }
 
