@@ -148,6 +148,9 @@ Partial Public Class Form_Gleichwertig_Suche
 	''' </summary>
 	Private Sub Button_OK_Click(sender As Object, e As EventArgs) Handles Button_OK.Click
 
+		' Nothing chosen yet (no detail shown): nothing to insert.
+		If VB_Verzeichnis_WB = "" Then Exit Sub
+
 		For i = 1 To 200
 
 			With VB_Waermebruecke(i)

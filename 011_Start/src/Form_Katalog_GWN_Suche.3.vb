@@ -28,6 +28,9 @@ Partial Public Class Form_Katalog_GWN_Suche
 
         Dim VB_Zeile As Integer
 
+        ' Nothing chosen yet (no detail shown): nothing to insert.
+        If VB_Verzeichnis_WB = "" Then Exit Sub
+
         ' Only slots 1 to 200 are searched. An entry counts as free while its GUID is empty. If
         ' every slot is taken, nothing is added and no detail dialog opens.
         For VB_Zeile = 1 To 200

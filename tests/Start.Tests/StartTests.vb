@@ -4,6 +4,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ' The program's modules and settings are Friend: they are reached by name.
+<Collection("Start")>
 Public Class StartTests
 
     Private Shared ReadOnly App As Assembly = GetType(Start.Form_Zentrale).Assembly
