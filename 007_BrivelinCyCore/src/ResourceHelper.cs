@@ -73,7 +73,14 @@ namespace Brivelin.CyCore
 		public static Guid GetGuid(string guidName)
 		{
 			// Throws if the entry is missing or is not in a valid Guid format.
-			return new Guid(guids.GetString(guidName));
+			// The guid resources are not in the sources: without them the guid is made from the
+			// name (the same name always gives the same guid).
+			try { return new Guid(guids.GetString(guidName)); }
+			catch (MissingManifestResourceException)
+			{
+				using (System.Security.Cryptography.MD5 md5 = System.Security.Cryptography.MD5.Create())
+					return new Guid(md5.ComputeHash(System.Text.Encoding.UTF8.GetBytes(guidName)));
+			}
 		}
 
         #endregion Methods 

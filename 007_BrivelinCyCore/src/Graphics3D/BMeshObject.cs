@@ -933,7 +933,7 @@ namespace Brivelin.CyCore.Graphics3D
 			{
 				if (sc.CurrentWriter is DocumentWriter)
 				{
-					FileEmbeddingType embeddingType = (FileEmbeddingType)(((DocumentWriter)sc.CurrentWriter).WriterOptions[A.UA.L(29571)]);
+					FileEmbeddingType embeddingType = (FileEmbeddingType)(((DocumentWriter)sc.CurrentWriter).WriterOptions[Brivelin.PrilaZo.IO.WriterOptions.IncludeObjectsKey]);
 
 					if (embeddingType == FileEmbeddingType.Always)
 					{

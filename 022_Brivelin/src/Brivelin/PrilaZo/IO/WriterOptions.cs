@@ -23,6 +23,15 @@ namespace Brivelin.PrilaZo.IO
         }
 
         /// <summary>
+        /// The keys under which the Add... methods below store their values, for the writers
+        /// that read them back.
+        /// </summary>
+        public static string PreviewKey { get { return Strings.StringsArray[380]; } }
+        public static string PreviewWidthKey { get { return Strings.StringsArray[381]; } }
+        public static string PreviewHeightKey { get { return Strings.StringsArray[382]; } }
+        public static string IncludeObjectsKey { get { return Strings.StringsArray[383]; } }
+
+        /// <summary>
         /// Adds default <see cref="FileWriter"/> preview properties
         /// </summary>
         /// <param name="withPreview">Default preview value</param>
