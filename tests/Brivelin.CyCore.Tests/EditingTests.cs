@@ -1,0 +1,112 @@
+using System;
+using Brivelin.CyCore.Collections;
+using Brivelin.CyCore.Graphics2D;
+using Brivelin.CyCore.Guides;
+using Brivelin.CyCore.Measurement;
+using Brivelin.CyMath;
+using Brivelin.CyMath.Collections;
+using Brivelin.CyMath.Geo3D;
+using Xunit;
+
+namespace Brivelin.CyCore.Tests
+{
+    [Collection("core")]
+    public class EditingTests : IDisposable
+    {
+        private readonly BoxCloser boxes = new BoxCloser();
+        private readonly Document doc;
+        private readonly BFoil foil;
+
+        public EditingTests(CoreFixture core)
+        {
+            doc = DocumentTests.NewDocument();
+            foil = doc.Views[0].ActiveFoil;
+        }
+
+        public void Dispose()
+        {
+            Application.DocManager.CloseDocument(null, doc);
+            boxes.Dispose();
+        }
+
+        private BaseLine AddLine(Vector3 p1, Vector3 p2)
+        {
+            var line = new BaseLine(doc, false, p1, p2, new Line2DProperties(typeof(BaseLine), 0));
+            doc.Insert(line, foil, Document.UndoMode.CreateItem);
+            return line;
+        }
+
+        private static void AssertPoint(double x, double y, Vector3 p)
+        {
+            Assert.Equal(x, p.x, 9);
+            Assert.Equal(y, p.y, 9);
+        }
+
+        [Fact]
+        public void UndoOfADeletionBringsTheObjectBack()
+        {
+            BaseLine line = AddLine(new Vector3(0, 0, 0), new Vector3(2, 0, 0));
+            doc.SelectObject(line, true);
+            doc.DeleteSelectedObjects();
+            Assert.Null(doc.FindBaseObjectByGuid(line.ObjectGuid));
+
+            doc.DocUndoManager.Undo();
+
+            BaseLine back = doc.FindBaseObjectByGuid(line.ObjectGuid) as BaseLine;
+            Assert.NotNull(back);
+            AssertPoint(2, 0, back.EndPoint);
+            Assert.True(doc.DocUndoManager.CanDoRedo());
+        }
+
+        [Fact]
+        public void MoveAndRotationOfASelectionGiveTheExpectedCoordinates()
+        {
+            BaseLine line = AddLine(new Vector3(1, 0, 0), new Vector3(3, 0, 0));
+            var circle = new BaseCircle(doc, false, new Circle3(new Vector3(0, 2, 0), 1, Vector3.unitZ), new Filled2DProperties(typeof(BaseCircle), 0));
+            doc.Insert(circle, foil, Document.UndoMode.CreateItem);
+            doc.SelectObject(line, true);
+            doc.SelectObject(circle, false);
+            BaseObjectCollList selection = doc.SelectedObjects;
+            Assert.Equal(2, selection.Count);
+
+            var translations = new Vector3List();
+            translations.Add(new Vector3(1, 1, 0));
+            translations.Add(new Vector3(1, 1, 0));
+            doc.MoveObjects(selection, translations, true);
+            AssertPoint(2, 1, line.StartPoint);
+            AssertPoint(4, 1, line.EndPoint);
+            AssertPoint(1, 3, circle.Center);
+
+            // a quarter turn about the origin: (x, y) -> (-y, x)
+            doc.RotateObjects(selection, new Vector3(0, 0, 0), Vector3.unitZ, Math.PI / 2, true);
+            AssertPoint(-1, 2, line.StartPoint);
+            AssertPoint(-1, 4, line.EndPoint);
+            AssertPoint(-3, 1, circle.Center);
+            Assert.Equal(1.0, circle.Radius, 9);
+
+            // undo takes back the rotation only
+            doc.DocUndoManager.Undo();
+            line = (BaseLine)doc.FindBaseObjectByGuid(line.ObjectGuid);
+            AssertPoint(2, 1, line.StartPoint);
+        }
+
+        [Fact]
+        public void GuideAndMeasureBetweenTwoPointsGiveTheDistance()
+        {
+            Vector3 p1 = new Vector3(1, 1, 0), p2 = new Vector3(4, 5, 0);
+            var guideProps = (GuideProperties)Application.BaseProps.FindBaseProperties(typeof(BGuide), 0);
+            var guide = new BGuide(doc, false, GuideType.Line, guideProps, p1, p2);
+            doc.Insert(guide, foil, Document.UndoMode.CreateItem);
+            Assert.Equal(5.0, guide.StartPoint.GetDistanceTo(guide.EndPoint), 9);
+
+            var props = (MeasureProperties)Application.BaseProps.FindBaseProperties(typeof(BMeasure), (int)MeasureType.Single);
+            var measure = new BMeasure(doc, doc.Views[0], false, p1, p2, 0.5, true, MeasureType.Single, props);
+            doc.Insert(measure, foil, Document.UndoMode.CreateItem);
+            Assert.True(measure.Lines.Count > 0);
+            BMeasureLine first = measure.Lines[0];
+            // the dimension text is the measure's own formatting of the length between the points
+            Assert.Equal(measure.Props.GetFormatedText(5.0), first.GetAutoText(0));
+            Assert.NotEqual(measure.Props.GetFormatedText(4.0), first.GetAutoText(0));
+        }
+    }
+}
