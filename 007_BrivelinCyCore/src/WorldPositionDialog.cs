@@ -24,6 +24,11 @@ namespace Brivelin.CyCore
     private ComboBox cityComboBox;
     private ComboBox countryComboBox;
 
+        public WorldPositionDialog()
+        {
+            InitializeComponent();
+        }
+
         protected override void Dispose(bool disposing)
         {
             if (disposing && (components != null))

@@ -12,6 +12,11 @@ namespace Brivelin.CyCore.Graphics3D
 {
 	public class DirectionalLightSourcePropertyPage : CyUserDialogPage
 	{
+		public DirectionalLightSourcePropertyPage()
+		{
+			InitializeComponent();
+		}
+
 		protected override void Dispose(bool disposing)
 		{
 			if (disposing)

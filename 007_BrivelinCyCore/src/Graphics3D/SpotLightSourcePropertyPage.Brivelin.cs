@@ -10,6 +10,11 @@ namespace Brivelin.CyCore.Graphics3D
 		/// </summary>
 		private System.ComponentModel.IContainer components = null;
 
+		public SpotLightSourcePropertyPage()
+		{
+			InitializeComponent();
+		}
+
 		/// <summary>
 		/// Clean up any resources being used.
 		/// </summary>
