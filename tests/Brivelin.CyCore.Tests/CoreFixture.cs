@@ -19,16 +19,22 @@ namespace Brivelin.CyCore.Tests
         public string Folder = Path.Combine(Path.GetTempPath(), "cycore-tests-" + Guid.NewGuid().ToString("N"));
 
         public BoxCloser Boxes;
+        private string madeFolder, madeList;
 
         public CoreFixture()
         {
             Directory.CreateDirectory(Folder);
             Boxes = new BoxCloser();
-            // the plug-in list the program ships in its plug-in folder (here with no entry)
-            Directory.CreateDirectory(GlobalConfig.AppPlugInPath);
+            // the plug-in list the program ships in its plug-in folder (here with no entry; the
+            // folder is beside the test host, and what is made here goes again at the end)
+            if (!Directory.Exists(GlobalConfig.AppPlugInPath))
+                madeFolder = Directory.CreateDirectory(GlobalConfig.AppPlugInPath).FullName;
             string list = Path.Combine(GlobalConfig.AppPlugInPath, ResourceHelper.GetString("PlugInLoadList"));
             if (!File.Exists(list))
+            {
                 File.WriteAllText(list, "<plugins/>");
+                madeList = list;
+            }
             IOManager.Initialize();
             Application.Initialize();
             Application.CollectPlugIns();
@@ -45,7 +51,15 @@ namespace Brivelin.CyCore.Tests
         public void Dispose()
         {
             Application.FinalizePlugIns();
-            try { Directory.Delete(Folder, true); } catch (IOException) { }
+            try
+            {
+                Directory.Delete(Folder, true);
+                if (madeList != null)
+                    File.Delete(madeList);
+                if (madeFolder != null)
+                    Directory.Delete(madeFolder, true);
+            }
+            catch (IOException) { }
         }
     }
 

@@ -63,6 +63,21 @@ namespace Brivelin.CyCore.Tests
             Assert.Equal(5.0, circle2.Radius, 9);
             Assert.Equal(1.0, circle2.Center.x, 9);
             Assert.Equal(2.0, circle2.Center.y, 9);
+            // the 2D view comes back with the document
+            Assert.Single(loaded.Views);
+            Assert.IsType<ViewMap2D>(loaded.Views[0].ViewMap);
+            Assert.True(Application.DocManager.CloseDocument(null, loaded));
+        }
+
+        [Fact]
+        public void WithoutALicenceTheDocumentManagerSavesNothing()
+        {
+            Document doc = NewDocument();
+            Assert.True(Application.Version.IsDemo);
+            doc.DocumentFileName = Path.Combine(core.Folder, "demo.cyp");
+            Assert.False(Application.DocManager.SaveDocument(null, doc, false));
+            Assert.Empty(Directory.GetFiles(core.Folder, "demo.*"));
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
         }
     }
 }
