@@ -668,7 +668,7 @@ namespace Brivelin.CyCore.Text
 
             // provide data and default event handling interface to enable selective data handling
             IList pages = AddDialogPages (args);
-            // Data and defaults both react to data changes and inside color changes.
+            // Data and default events go to each data object once.
             args.PageDialog.DataEventHandling = PageEventHandlingType.EachDataObjectOnce;
             // Defaults use the same handling as data.
             args.PageDialog.DefaultsEventHandling = PageEventHandlingType.EachDataObjectOnce;
