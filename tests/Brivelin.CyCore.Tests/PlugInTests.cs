@@ -10,11 +10,12 @@ namespace Brivelin.CyCore.Tests
 {
     public class GoodPlugIn : IPlugIn
     {
+        public static IPlugInHost Host;
         public string Name { get { return "good"; } }
         public string Description { get { return ""; } }
         public string Author { get { return ""; } }
         public string Version { get { return "1"; } }
-        public void Initialize(IPlugInHost plugInHost) { }
+        public void Initialize(IPlugInHost plugInHost) { Host = plugInHost; }
         public void Dispose() { }
     }
 
@@ -61,6 +62,26 @@ namespace Brivelin.CyCore.Tests
             Assert.Empty(loaded);
             Assert.Equal(before + 1, DalraVelHost.LoadExceptionStack.Exceptions.Count);
             Assert.IsType<PlugInLoadException>(DalraVelHost.LoadExceptionStack.Exceptions.Peek());
+        }
+
+        [Fact]
+        public void TheApplicationCollectsAndStartsThePlugInsOfItsList()
+        {
+            string list = Path.Combine(Brivelin.PrilaZo.GlobalConfig.AppPlugInPath, ResourceHelper.GetString("PlugInLoadList"));
+            string shipped = File.ReadAllText(list);
+            try
+            {
+                File.WriteAllText(list, "<plugins><plugin type=\"" + typeof(GoodPlugIn).AssemblyQualifiedName + "\" displayName=\"good\"/></plugins>");
+                Application.CollectPlugIns();
+                Assert.Contains(DalraVelHost.PlugIns.Cast<PlugInData>(), d => d.PlugIn is GoodPlugIn);
+                Application.InitializePlugIns();
+                Assert.Same(Application.PlugInHost, GoodPlugIn.Host);
+            }
+            finally
+            {
+                File.WriteAllText(list, shipped);
+                Application.CollectPlugIns();
+            }
         }
 
         [Fact]

@@ -148,6 +148,8 @@ namespace Brivelin.CyCore.PlugIn
                     }
                 }
 			}
+			// the list file is not kept open once it is read
+			reader.Close();
 
 			// Validate all plug-ins were loaded
 			PlugInDataList failedList = new PlugInDataList();
