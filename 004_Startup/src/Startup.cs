@@ -65,7 +65,8 @@ static class StringTable {
    byte[] nameBytes = System.Convert.FromBase64String (resourceName);
    resourceName = System.Text.Encoding.UTF8.GetString (nameBytes, 0, nameBytes.Length);
    Stream resourceStream = Assembly.GetExecutingAssembly ().GetManifestResourceStream (resourceName);
-   StringData = ResourceReader.ReadResourceStream (97, resourceStream);
+   // The blob is not in the sources: with no stream there is nothing to decode.
+   if (resourceStream != null) StringData = ResourceReader.ReadResourceStream (97, resourceStream);
   }
  }
  /// <summary>
@@ -74,6 +75,7 @@ static class StringTable {
  /// gives 0x104 = 260 bytes, which is 130 UTF-16 characters.
  /// </summary>
  internal static string GetString(int offset) {
+  if (StringData == null) return "#" + offset;
   int length = 0;
   if ((StringData [offset] & 0x80) == 0) {
    length = StringData [offset];
