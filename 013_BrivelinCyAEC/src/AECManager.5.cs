@@ -16,8 +16,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Collections;
 using Brivelin.MeltaBex;
-using Infragistics.Shared;
-using A = Brivelin.CyAEC.Resource.Localization.AECTextResources;
 
 #endregion
 

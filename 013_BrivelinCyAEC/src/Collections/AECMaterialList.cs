@@ -8,11 +8,11 @@ using Brivelin.MeltaBex.Public;
 namespace Brivelin.CyAEC.Collections
 {
   [Serializable]
-  public class AECMaterialList : IAECMaterialList, ICopyable<AECMaterialList>
+  public class AECMaterialList : IAECMaterialList, IList, ICollection, IEnumerable, ICloneable, ICopyable<AECMaterialList>
   {
     [System.Diagnostics.CodeAnalysis.SuppressMessage("Microsoft.Performance", "CA1815:OverrideEqualsAndOperatorEqualsOnValueTypes")]
     [Serializable]
-    private sealed class Enumerator : IAECMaterialEnumerator
+    private sealed class Enumerator : IAECMaterialEnumerator, IEnumerator
     {
       private readonly Data _data;
       private int _count;

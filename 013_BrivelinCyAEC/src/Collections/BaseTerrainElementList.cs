@@ -8,7 +8,7 @@ using NineRays.Obfuscator;
 namespace Brivelin.CyAEC.Collections
 {
     [Serializable]
-    public class BaseTerrainElementList : IBaseTerrainElementList
+    public class BaseTerrainElementList : IBaseTerrainElementList, System.Collections.IList, System.Collections.ICollection, System.Collections.IEnumerable, ICloneable
     {
         [NotObfuscate]
         private readonly Data _data;
@@ -628,7 +628,7 @@ namespace Brivelin.CyAEC.Collections
             }
         }
         [Serializable]
-        private sealed class Enumerator : IBaseTerrainElementEnumerator
+        private sealed class Enumerator : IBaseTerrainElementEnumerator, System.Collections.IEnumerator
         {
             private readonly Data _data;
             private int _count;

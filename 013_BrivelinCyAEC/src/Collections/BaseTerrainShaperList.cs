@@ -8,7 +8,7 @@ namespace Brivelin.CyAEC.Collections {
 	/// A collection that stores object of type BaseTerrainShaper.
 	/// </summary>
 	[Serializable()]
-	public class BaseTerrainShaperList : IBaseTerrainShaperList {
+	public class BaseTerrainShaperList : IBaseTerrainShaperList, IList, ICollection, IEnumerable, ICloneable {
 		[NineRays.Obfuscator.NotObfuscateAttribute()]
 		private readonly Data _data;
 
@@ -602,7 +602,7 @@ namespace Brivelin.CyAEC.Collections {
 		}
 
 		[Serializable()]
-		private sealed class Enumerator : IBaseTerrainShaperEnumerator {
+		private sealed class Enumerator : IBaseTerrainShaperEnumerator, IEnumerator {
 			private readonly Data _data;
 			private int _count;
 			private int _index;

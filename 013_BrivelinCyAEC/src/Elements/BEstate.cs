@@ -12,7 +12,7 @@ using Brivelin.PrilaZo;
 
 using Brivelin.CyAEC.Model;
 
-namespace Brivelin.CyAEC.Elements
+namespace Brivelin.CyAEC.Model
 {
 	/// <summary>
 	/// Model object for an estate contour on the terrain

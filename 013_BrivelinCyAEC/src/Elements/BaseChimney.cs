@@ -25,6 +25,7 @@ using Brivelin.MeltaBex.Public;
 using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
 using Brivelin.CyAEC.Elements.Roof;
+using Brivelin.CyAEC.Elements.Chimney;
 
 namespace Brivelin.CyAEC.Elements
 {

@@ -28,7 +28,6 @@ using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyAEC.Elements.Openings;
 using Brivelin.CyAEC.Elements.Energy.Enev;
 
-using A = Brivelin.PP;
 
 
 

@@ -8,8 +8,6 @@ using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Materials;
 using Brivelin.CyAEC.Model;
-using BS = Brivelin.CyAEC.Properties.BasicSurfacing;
-using Op = Brivelin.CyAEC.Properties.Opening;
 
 
 using Brivelin.CyCore;

@@ -12,17 +12,14 @@ using CCol = Brivelin.CyCore.Collections;
 using CCV2D = Brivelin.CyCore.V2D;
 using CG = Brivelin.CyGUI;
 using CGB = Brivelin.CyGUI.Base;
-using CGV = Brivelin.CyGUI.GUIVisu;
 using CM = Brivelin.CyMath;
 using CMCol = Brivelin.CyMath.Collections;
 using CMG2D = Brivelin.CyMath.Geo2D;
 using CMG3D = Brivelin.CyMath.Geo3D;
 using CS = Brivelin.CySolid;
 using CSCol = Brivelin.CySolid.Collections;
-using CSB = Brivelin.CySolid.Bool;
 using CU = Brivelin.PrilaZo;
 using CUAttr = Brivelin.PrilaZo.Attributes;
-using CUM = Brivelin.PrilaZo.Model;
 using CV = Brivelin.MeltaBex.Public;
 
 namespace Brivelin.CyAEC.Elements{ using A = Brivelin.CyAEC;

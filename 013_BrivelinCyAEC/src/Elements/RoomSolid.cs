@@ -1,8 +1,6 @@
 using System;
 using System.Runtime.Serialization;
 
-using CAB = Brivelin.CyAEC.Base;
-using CAC = Brivelin.CyAEC.Catalog;
 using CAE = Brivelin.CyAEC.Elements;
 using CAW = Brivelin.CyAEC.Elements.Wall;
 using CMCol = Brivelin.CyMath.Collections;
@@ -10,12 +8,10 @@ using C = Brivelin.CyCore;
 using CCatalog = Brivelin.CyCatalog;
 using CS = Brivelin.CySolid;
 using CSCol = Brivelin.CySolid.Collections;
-using CSB = Brivelin.CySolid.Bool;
 using CM = Brivelin.CyMath;
 using CMG2D = Brivelin.CyMath.Geo2D;
 using CMG3D = Brivelin.CyMath.Geo3D;
 using CU = Brivelin.PrilaZo;
-using CGV = Brivelin.CyGUI.GUIVisu;
 using CG = Brivelin.CyGUI;
 using CGB = Brivelin.CyGUI.Base;
 using CVisu = Brivelin.MeltaBex;

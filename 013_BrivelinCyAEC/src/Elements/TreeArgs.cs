@@ -2,24 +2,17 @@ using System;
 
 using A  = Brivelin.CyAEC;
 using C  = Brivelin.CyCore;
-using CAB= Brivelin.CyAEC.Base;
 using CAE= Brivelin.CyAEC.Elements;
-using CAF= Brivelin.CyAEC.Elements.Foil;
 using CAW= Brivelin.CyAEC.Elements.Wall;
-using CAT =Brivelin.CyAEC.Catalog;
-using CAM= Brivelin.CyAEC.Catalog.Model;
 using CCatalog =Brivelin.CyCatalog;
 using CMCol= Brivelin.CyMath.Collections;
 using CS = Brivelin.CySolid;
 using CSCol = Brivelin.CySolid.Collections;
-using CSB=Brivelin.CySolid.Bool;
 using CM = Brivelin.CyMath;
 using CMG2D = Brivelin.CyMath.Geo2D;
 using CMG3D = Brivelin.CyMath.Geo3D;
 using CU = Brivelin.PrilaZo;
-using CUM = Brivelin.PrilaZo.Model;
 using CG = Brivelin.CyGUI;
-using CGV = Brivelin.CyGUI.GUIVisu;
 using CGB = Brivelin.CyGUI.Base;
 using CVisu = Brivelin.MeltaBex;
 

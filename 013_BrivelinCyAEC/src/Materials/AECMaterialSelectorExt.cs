@@ -4,7 +4,6 @@ using Brivelin.CyCore.Settings;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.IO;
-using Infragistics.Shared;
 using Infragistics.Win;
 using Infragistics.Win.Misc;
 using System;

@@ -18,7 +18,6 @@ using Brivelin.CyCore.V2D;
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Ceiling;
-using Version = Brivelin.CyCore.Version;
 using Cursor = Brivelin.CyCore.Cursors.Cursor;
 
 namespace Brivelin.CyAEC.Elements.Ceiling

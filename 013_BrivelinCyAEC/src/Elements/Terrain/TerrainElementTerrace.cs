@@ -12,7 +12,6 @@ using Brivelin.PrilaZo;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyAEC.Elements.Terrain;
 using Brivelin.CyAEC.Materials;
-using Brivelin.CyApp;
 
 namespace Brivelin.CyAEC.Elements.Terrain
 {

@@ -11,7 +11,6 @@ using Brivelin.MeltaBex.Public;
 using Brivelin.CyAEC.Materials;
 using Brivelin.CyAEC.Elements.Terrain;
 using Brivelin.Preview;
-using Brivelin.CyApp;
 
 namespace Brivelin.CyAEC.Elements.Terrain
 {

@@ -17,7 +17,6 @@ using Brivelin.PrilaZo.Configuration;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
 using Brivelin.Preview;
-using INV = Brivelin.CyGUI.Base.IControlNameValue;
 
 namespace Brivelin.CyAEC.Elements.Terrain
 {

@@ -15,11 +15,8 @@ using Brivelin.PrilaZo.Configuration;
 using Brivelin.MeltaBex.Public;
 using Brivelin.Preview;
 
-using CODE = Brivelin.PrilaZo.Serialization.NonSerializedAttribute;
 
 
-using INV = Brivelin.CyGUI.Base.IControlNameValue;
-using PNC = Brivelin.CyAEC.Elements.Terrain.TerrainFormPlateauPageControl;
 
 namespace Brivelin.CyAEC.Elements.Terrain
 {

@@ -6,7 +6,6 @@ using Brivelin.CyCore;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.MeltaBex;
-using Elevation = Brivelin.CyMath.Geo2D.Elevation;
 
 namespace Brivelin.CyAEC.Elements.Wall
 {

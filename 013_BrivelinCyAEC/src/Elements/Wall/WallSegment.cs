@@ -2,7 +2,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 {
 	using System;
 	using Vector2 = Brivelin.CyMath.Vector2;
-	using CyString = Brivelin.PrilaZo.CyString;
 	using Brivelin.CyAEC.Model;
 	using IAreaProvider = Brivelin.CyCore.Quantities.IAreaProvider;
 	using AreaResult = Brivelin.CyCore.Quantities.AreaResult;

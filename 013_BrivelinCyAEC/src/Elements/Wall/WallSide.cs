@@ -4,7 +4,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 	using Vector2 = Brivelin.CyMath.Vector2;
 	using Vector3 = Brivelin.CyMath.Vector3;
 	using Brivelin.CyAEC.Collections;
-	using Appearance = Brivelin.CyGUI.Base.Appearance;
 
 	/// <summary>
 	/// This class represents one wall face of a wall, marked by a constant direction. 
