@@ -22,42 +22,6 @@ using Brivelin.CyCatalog.Addresses;
 
 namespace Brivelin.CyCatalog
 {
-	#region Delegates
-	//
-	public delegate void CatalogVisibilityEventHandler(object sender, CatalogVisibilityEventArgs e);
-	//
-	#endregion
-
-	#region Enums
-	//
-	public enum ActiveCategory {
-		Catalog,
-		DataBase,
-		Addresses,
-	}
-	//
-	[Flags]
-	public enum CatalogToolbarFlags {
-		None        = 0x00000000,
-		NoAEC       = 0x00000001,
-		NoObjects   = 0x00000002,
-		NoTextures  = 0x00000004,
-		NoMaterials = 0x00000008,
-		NoGraphics2D = 0x00000010,
-		NoProducer  = 0x00000020,
-		NoArchitects= 0x00000040,
-	};
-	//
-	[Flags]
-	public enum SuppressedDialogFlags {
-		None      = 0x00000000,
-		Object    = 0x00000001,
-		Material  = 0x00000002,
-		Textures  = 0x00000004,
-	};
-	//
-	#endregion
-
 	/// <summary>
 	/// Catalog is the control for the library database control.
 	/// </summary>

@@ -1,4 +1,3 @@
-using Brivelin.Graphics;
 using Brivelin.CyCatalog.Addresses;
 using Brivelin.CyCatalog.ProducerCatalog;
 

@@ -6,7 +6,6 @@ using Brivelin.CyCatalog;
 using Brivelin.CyGUI.Controls;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.IO;
-using Brivelin.CyCore.Application;
 using Brivelin.CyGUI.Base;
 using Brivelin.MeltaBex.Files;
 using Brivelin.CyMath;

@@ -5,9 +5,7 @@ using System.Resources;
 
 using Brivelin.CyCore.Serialization;
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.Utility;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Base;
 
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.IO;

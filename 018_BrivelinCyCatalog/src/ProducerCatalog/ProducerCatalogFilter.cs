@@ -2,26 +2,16 @@ using System;
 using System.Windows.Forms;
 using System.Drawing.Design;
 
-using Brivelin.CyCore.Utility;
-using Brivelin.CyCore.Security;
 using Brivelin.CyCore.Serialization;
 using Brivelin.CyCore.Collections;
 
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Forms;
 using Brivelin.CyGUI.Controls.CatalogTreeView;
-using Brivelin.CyGUI.Controls.CatalogTreeView.Design;
 
 namespace Brivelin.CyCatalog.ProducerCatalog
 {
-  public enum ProducerFilterType
-  {
-    AND,
-    OR
-  }
-
   /// <summary>
   /// Base filter holding an identifier and a search text; both may be changed after construction.
   /// </summary>

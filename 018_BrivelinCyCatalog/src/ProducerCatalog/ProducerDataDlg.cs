@@ -8,7 +8,6 @@ using System.Globalization;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyCore.Serialization;
-using Brivelin.CyCore.Utility;
 using Brivelin.CyGUI.Controls.CatalogTreeView;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.IO;

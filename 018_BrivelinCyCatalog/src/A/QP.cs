@@ -1,0 +1,11 @@
+namespace A
+{
+    /// <summary>
+    /// Kind of a producer catalog designer entry: a pattern document or a media file.
+    /// </summary>
+    internal enum QP
+    {
+        Pattern,
+        Media
+    }
+}
