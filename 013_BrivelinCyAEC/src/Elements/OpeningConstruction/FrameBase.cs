@@ -4,6 +4,7 @@ using System.Runtime.Serialization;
 
 using Brivelin.CyCore.Collections;
 using Brivelin.CyMath;
+using PlaneType = Brivelin.CyMath.Util.PlaneType;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;

@@ -18,7 +18,11 @@ namespace Brivelin.CyAEC.Elements.Roof
 		eHorizontal,
 		eMostRectangular,
 		eRafter,
-		eJampSill
+		eJampSill,
+		Typ1,
+		Typ2,
+		Typ3,
+		Typ0 = nothing
 	}
 
 	#endregion

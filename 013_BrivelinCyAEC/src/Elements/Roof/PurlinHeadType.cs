@@ -18,6 +18,8 @@ namespace Brivelin.CyAEC.Elements.Roof
 	{
 		PURLIN_ORTHOGONAL = 0,
 		PURLIN_VERTICAL,
-		PURLIN_HORIZONTAL
+		PURLIN_HORIZONTAL,
+		AngledCut,
+		Circle1
 	}
 }

@@ -49,7 +49,8 @@ namespace Brivelin.CyAEC.Elements.Roof
 		eOldLayoutComType2 =	11,
 		eOldLayoutComType3 =	12,
 		eOldLayoutComType4 = 13,
-		eOldLayoutComType5 = 14
+		eOldLayoutComType5 = 14,
+		eNothing = eNoCut
 	}
 	#endregion  Enumeration eRafterCutType
 	//---------------------------------------------------------------------

@@ -120,19 +120,6 @@ namespace Brivelin.CyAEC.Elements.Roof
   }
 
   /// <summary>
-  /// eNothing is 0, so an unset cut field means no cut. The other cuts follow as 1 to 5.
-  /// </summary>
-  public enum eRafterCutType
-  {
-    eNothing = 0,
-    eRightAngled,
-    eVertical,
-    eHorizontal,
-    eAngleGlobal,
-    eAngleLocal
-  }
-
-  /// <summary>
   /// OnCeiling is 0 and so is the default for an unset field.
   /// </summary>
   public enum eSupportingPoint { OnCeiling = 0, OnRafters = 1 };
@@ -188,21 +175,6 @@ namespace Brivelin.CyAEC.Elements.Roof
   /// eMiddle is 0 and the default. eFixPlumbDistance is 1.
   /// </summary>
   public enum ePurlinAlignment { eMiddle = 0, eFixPlumbDistance };
-  #endregion
-
-  #region enum PurlinHeadType
-  /// <summary>
-  /// Artbestimmung des Dachlaufstabkopfes
-  /// </summary>
-  public enum PurlinHeadType
-  {
-    /// <summary>
-    /// Explicit values 0 to 2. Default is 0.
-    /// </summary>
-    Default		= 0,
-    AngledCut	= 1,
-    Circle1		= 2
-  }
   #endregion
 
   #region Collar Beam Types
@@ -304,20 +276,6 @@ namespace Brivelin.CyAEC.Elements.Roof
 		HoleRoof,
 		OuterRoof
 	};
-  #endregion
-
-  #region ePrincipalCorniceType
-  /// <summary>
-  /// The standard cornice types Typ1 to Typ3 take the values 1 to 3.
-  /// </summary>
-  public enum ePrincipalCorniceType
-  {
-    /// <summary>No standard ones</summary>
-    nothing = 0,
-    Typ1,  
-    Typ2,  
-    Typ3   
-  }; 
   #endregion
 
 	/// <summary>

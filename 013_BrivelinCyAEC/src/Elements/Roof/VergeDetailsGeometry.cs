@@ -5,6 +5,7 @@ using System.Collections.Generic;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
+using DoubleCollection = Brivelin.CyMath.Collections.DoubleList;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;

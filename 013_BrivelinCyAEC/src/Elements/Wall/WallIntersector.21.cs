@@ -19,7 +19,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
         #region Private Static Methods
 
-        private static void M(Elements.Wall.BaseWall wall, BaseObjectCollList baseObjectCollList, IntersectionLocation intersectionLocation)
+        private static void M(Elements.BaseWall wall, BaseObjectCollList baseObjectCollList, IntersectionLocation intersectionLocation)
         {
             if ((null == baseObjectCollList) || (intersectionLocation == IntersectionLocation.None))
                 return;
@@ -30,7 +30,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
                 // special situation with one wall only
 
-                Elements.Wall.BaseWall baseWall2 = (Elements.Wall.BaseWall)baseObjectCollList[0];
+                Elements.BaseWall baseWall2 = (Elements.BaseWall)baseObjectCollList[0];
                 IntersectionLocation intersectionLocation2 = L(baseWall2, wall);
 
                 if (OL(wall, intersectionLocation, baseWall2, intersectionLocation2))
@@ -60,7 +60,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 // ends.
                 while (flag)
                 {
-                    foreach (Elements.Wall.BaseWall baseWall in baseObjectCollList)
+                    foreach (Elements.BaseWall baseWall in baseObjectCollList)
                     {
                         IntersectionLocation intersectionLocation2 = L(baseWall, wall);
                         foreach (Brivelin.CyAEC.Model.IntersectionWall intersectionWall in baseWall.intersectedWalls)
@@ -69,7 +69,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                             {
                                 if (intersectionWall.Location == intersectionLocation2)
                                 {
-                                    Elements.Wall.BaseWall baseWall2 = ((BaseObject)wall).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.Wall.BaseWall;
+                                    Elements.BaseWall baseWall2 = ((BaseObject)wall).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
                                     if (L(baseWall2, wall) == IntersectionLocation.Between)
                                     {
                                         M(baseWall, baseObjectCollList2);
@@ -87,7 +87,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                             M((BaseWall)baseObjectCollList[0], baseObjectCollList2);
                     }
 
-                    foreach (Elements.Wall.BaseWall baseWall in baseObjectCollList2)
+                    foreach (Elements.BaseWall baseWall in baseObjectCollList2)
                         baseObjectCollList.Remove(baseWall);
 
                     if (baseObjectCollList2.Count == 0)
@@ -96,7 +96,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     }
                     else if (1 == baseObjectCollList2.Count)
                     {
-                        Elements.Wall.BaseWall baseWall2 = (Elements.Wall.BaseWall)baseObjectCollList2[0];
+                        Elements.BaseWall baseWall2 = (Elements.BaseWall)baseObjectCollList2[0];
                         IntersectionLocation intersectionLocation2 = L(baseWall2, wall);
 
                         if (VL(baseWall2, intersectionLocation2, wall, intersectionLocation))
@@ -135,8 +135,8 @@ namespace Brivelin.CyAEC.Elements.Wall
             // special condition is worth to check here
             // if general wall, check two intersect with two others
             bool flag5 = false;
-            Elements.Wall.BaseWall baseWall3 = null;
-            foreach (Elements.Wall.BaseWall baseWall in baseObjectCollList)
+            Elements.BaseWall baseWall3 = null;
+            foreach (Elements.BaseWall baseWall in baseObjectCollList)
             {
                 if (L(baseWall, wall) == IntersectionLocation.Between)
                 {
@@ -150,7 +150,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             // and not walked one by one.
             if (null != baseWall3)
             {
-                foreach (Elements.Wall.BaseWall baseWall in baseObjectCollList)
+                foreach (Elements.BaseWall baseWall in baseObjectCollList)
                 {
                     if (baseWall != wall && baseWall != baseWall3 && L(baseWall3, baseWall) == IntersectionLocation.Between)
                     {
@@ -185,9 +185,9 @@ namespace Brivelin.CyAEC.Elements.Wall
             bool flag6 = false;
             // Checks whether any two walls in the list share the same segments; if so, the walk
             // later uses only the in-range local check for locations.
-            foreach (Elements.Wall.BaseWall baseWall in baseObjectCollList)
+            foreach (Elements.BaseWall baseWall in baseObjectCollList)
             {
-                foreach (Elements.Wall.BaseWall baseWall4 in baseObjectCollList)
+                foreach (Elements.BaseWall baseWall4 in baseObjectCollList)
                 {
                     if (baseWall != baseWall4)
                     {
@@ -201,10 +201,10 @@ namespace Brivelin.CyAEC.Elements.Wall
             }
             //////////////////////////////////////
 
-            Elements.Wall.BaseWall baseWall5 = (Elements.Wall.BaseWall)baseObjectCollList[0];
+            Elements.BaseWall baseWall5 = (Elements.BaseWall)baseObjectCollList[0];
             // Assumes the list now holds at least two walls; the walls added above and the
             // one-wall case handled earlier are what this depends on.
-            Elements.Wall.BaseWall baseWall6 = (Elements.Wall.BaseWall)baseObjectCollList[1];
+            Elements.BaseWall baseWall6 = (Elements.BaseWall)baseObjectCollList[1];
 
             // Picks the location where the walk starts: first the local check within range, then
             // without the range limit, and if neither gives a usable end the new wall itself
@@ -224,7 +224,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             IntersectionLocation intersectionLocation4 = IntersectionLocation.None;
 
             // remember the starting wall
-            Elements.Wall.BaseWall baseWall7 = baseWall5;
+            Elements.BaseWall baseWall7 = baseWall5;
 
             // Collects the joined top-view outlines as the walk goes; the first pair adds the
             // starting wall's outline too, so every wall in the ring appears once.
@@ -355,9 +355,9 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// Between on that wall's own side, every third wall the two share is relinked to the wall
         /// beside it, using the location that is not Between.
         /// </summary>
-        private static void P(Elements.Wall.BaseWall baseWall)
+        private static void P(Elements.BaseWall baseWall)
         {
-            Elements.Wall.BaseWall baseWall2 = null;
+            Elements.BaseWall baseWall2 = null;
 
             // Iterates over a copy because AddToIntersectedWalls may change the list while it is
             // being read.
@@ -365,7 +365,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
                 if (intersectionWall.Location == IntersectionLocation.Between)
                 {
-                    baseWall2 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.Wall.BaseWall;
+                    baseWall2 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
                     if (null != baseWall2)
                     {
                         // if baseWall is between baseWall2 
@@ -380,7 +380,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                     if (baseWall.intersectedWalls.Contains(intersectionWall2))
                                     {
                                         ///////////////////////
-                                        Elements.Wall.BaseWall baseWall3 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid(intersectionWall2.WallGuid) as Elements.Wall.BaseWall;
+                                        Elements.BaseWall baseWall3 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid(intersectionWall2.WallGuid) as Elements.BaseWall;
                                         if (null != baseWall3)
                                         {
                                             // if before between
@@ -417,7 +417,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// Joins the wall with every wall linked at the given location. A single partner is joined
         /// directly, while several partners are gathered and handled as a group through M.
         /// </summary>
-        private static void P(Elements.Wall.BaseWall baseWall, IntersectionLocation intersected, BaseObjectCollList walls)
+        private static void P(Elements.BaseWall baseWall, IntersectionLocation intersected, BaseObjectCollList walls)
         {
             System.Collections.ArrayList arrayList = new System.Collections.ArrayList();
 
@@ -438,7 +438,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
             if (1 == arrayList.Count)
             {
-                Elements.Wall.BaseWall baseWall2 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid((arrayList[0] as Brivelin.CyAEC.Model.IntersectionWall).WallGuid) as Elements.Wall.BaseWall;
+                Elements.BaseWall baseWall2 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid((arrayList[0] as Brivelin.CyAEC.Model.IntersectionWall).WallGuid) as Elements.BaseWall;
 
                 // Walls with the same segments need no trimming.
                 if (BB(baseWall, baseWall2))
@@ -471,7 +471,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
                 foreach (Brivelin.CyAEC.Model.IntersectionWall intersectionWall in arrayList)
                 {
-                    Elements.Wall.BaseWall baseWall2 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.Wall.BaseWall;
+                    Elements.BaseWall baseWall2 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
 
                     // Partners without segments on either outer side cannot be trimmed, so they
                     // are left out of the group.
@@ -502,12 +502,12 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// Applies fixed joints first, the beginning and then the end. Each location is tried
         /// without range, then with range, then with the global check, until one is not None.
         /// </summary>
-        private static void U(Elements.Wall.BaseWall baseWall, CyCore.Collections.BaseObjectCollList baseObjectCollList)
+        private static void U(Elements.BaseWall baseWall, CyCore.Collections.BaseObjectCollList baseObjectCollList)
         {
             // match with other solids?
             if (baseWall.HasFixedIntersection(true))
             {
-                Elements.Wall.BaseWall baseWall2 = baseWall.FixedIntersectedWallBeginning;
+                Elements.BaseWall baseWall2 = baseWall.FixedIntersectedWallBeginning;
 
                 IntersectionLocation intersected = GetIntersectionLocationW1W2(baseWall, baseWall2, false);
                 if (IntersectionLocation.None == intersected)
@@ -544,7 +544,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
             if (baseWall.HasFixedIntersection(false))
             {
-                Elements.Wall.BaseWall baseWall2 = baseWall.FixedIntersectedWallEnd;
+                Elements.BaseWall baseWall2 = baseWall.FixedIntersectedWallEnd;
 
                 Poly2List poly2List = new Poly2List();
                 int num = poly2List.Add(baseWall.TopViewEdgesIntersected);
@@ -598,7 +598,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// <param name="w">Base wall to add.</param>
         /// <param name="foil">Foil that you want to intersect.</param>
         /// <param name="intersectionMode">Intersection Mode on how walls would intersect</param>
-        public static void AddOneWall(Elements.Wall.BaseWall w, BFoil foil, IntersectionMode intersectionMode, bool breakNewWall, bool addAdditional, BaseObjectCollList affectedWalls, bool intersectNewHitted, double intersectionTolerance)
+        public static void AddOneWall(Elements.BaseWall w, BFoil foil, IntersectionMode intersectionMode, bool breakNewWall, bool addAdditional, BaseObjectCollList affectedWalls, bool intersectNewHitted, double intersectionTolerance)
         {
             // Stores the tolerance in a static field; later calls without a tolerance, and the
             // duplicate-point cleanup below, use whatever value was stored last.
@@ -669,7 +669,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 // if from change detect, build instantly
                 L(w, false, affectedWalls);
 
-                foreach (Elements.Wall.BaseWall aObject in affectedWalls)
+                foreach (Elements.BaseWall aObject in affectedWalls)
                 {
                     aObject.AdjustLength();
                 }
@@ -681,7 +681,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                 foreach (Brivelin.CyAEC.Model.IntersectionWall intersectionWall in w.intersectedWalls)
                 {
-                    Elements.Wall.BaseWall baseWall = ((BaseObject)w).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.Wall.BaseWall;
+                    Elements.BaseWall baseWall = ((BaseObject)w).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
                     if (null != baseWall)
                     {
                         // if more weired lines, reset and call again
@@ -693,7 +693,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     }
                 }
 
-                foreach (Elements.Wall.BaseWall baseWall in affectedWalls)
+                foreach (Elements.BaseWall baseWall in affectedWalls)
                 {
                     if (!(baseWall is Elements.Wall.DivideRoomWall))
                     {
@@ -739,7 +739,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// <summary>
         /// Adds and intersect the wall.
         /// </summary>
-        public static void AddOneWall(Elements.Wall.BaseWall w, BFoil foil, IntersectionMode intersectionMode, bool breakNewWall, bool addAdditional, BaseObjectCollList affectedWalls)
+        public static void AddOneWall(Elements.BaseWall w, BFoil foil, IntersectionMode intersectionMode, bool breakNewWall, bool addAdditional, BaseObjectCollList affectedWalls)
         {
             // Uses the default tolerance and intersects walls that are newly hit.
             AddOneWall(w, foil, intersectionMode, breakNewWall, addAdditional, affectedWalls, true, hp);
@@ -748,7 +748,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// <summary>
         /// Adds and intersect the wall.
         /// </summary>
-        public static void AddOneWall(Elements.Wall.BaseWall w, BFoil foil, IntersectionMode intersectionMode, bool breakNewWall, bool addAdditional, BaseObjectCollList affectedWalls, bool intersectNewHitted)
+        public static void AddOneWall(Elements.BaseWall w, BFoil foil, IntersectionMode intersectionMode, bool breakNewWall, bool addAdditional, BaseObjectCollList affectedWalls, bool intersectNewHitted)
         {
             AddOneWall(w, foil, intersectionMode, breakNewWall, addAdditional, affectedWalls, intersectNewHitted, hp);
         }
@@ -756,7 +756,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// <summary>
         /// Adds and intersect the wall.
         /// </summary>
-        public static void AddOneWall(Elements.Wall.BaseWall w, BFoil foil, IntersectionMode intersectionMode, bool breakNewWall, bool addAdditional, BaseObjectCollList affectedWalls, double intersectionTolerance)
+        public static void AddOneWall(Elements.BaseWall w, BFoil foil, IntersectionMode intersectionMode, bool breakNewWall, bool addAdditional, BaseObjectCollList affectedWalls, double intersectionTolerance)
         {
             // With an explicit tolerance, newly hit walls are not intersected.
             AddOneWall(w, foil, intersectionMode, breakNewWall, addAdditional, affectedWalls, false, intersectionTolerance);
@@ -766,7 +766,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// Intersects the wall only with walls found around it that are not yet in the affected
         /// list. End joints are resolved before middle joints here.
         /// </summary>
-        public static void IntersectNewHittedWalls(Elements.Wall.BaseWall w, BFoil foil, BaseObjectCollList affectedWalls)
+        public static void IntersectNewHittedWalls(Elements.BaseWall w, BFoil foil, BaseObjectCollList affectedWalls)
         {
             // If intersection mode is never, exit function
             if (w.IntersectionMode == IntersectionMode.Never)
@@ -784,7 +784,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             if (null == baseObjectCollList || 0 == baseObjectCollList.Count)
                 return;
 
-            foreach (Elements.Wall.BaseWall aObject in affectedWalls)
+            foreach (Elements.BaseWall aObject in affectedWalls)
             {
                 // if found then remove
                 if (baseObjectCollList.Contains(aObject))
@@ -808,7 +808,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             // if from change detected, build instantly
             L(w, false, affectedWalls);
 
-            foreach (Elements.Wall.BaseWall aObject in affectedWalls)
+            foreach (Elements.BaseWall aObject in affectedWalls)
             {
                 aObject.AdjustLength();
             }
@@ -818,7 +818,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// Removes the specified wall from visible changes.
         /// </summary>
         /// <param name="w">Base wall to remove.</param>
-        public static void RemoveOneWallEx(Elements.Wall.BaseWall w, BFoil foil, CyAEC.Model.BStory story, bool fromChange, BaseObjectCollList affectedWalls)
+        public static void RemoveOneWallEx(Elements.BaseWall w, BFoil foil, CyAEC.Model.BStory story, bool fromChange, BaseObjectCollList affectedWalls)
         {
             // Intersected walls
             CyCore.Collections.BaseObjectCollList intersectedWalls = new BaseObjectCollList();
@@ -842,7 +842,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             if (!fromChange)
             {
                 // if not from change, not call delete action
-                foreach (Elements.Wall.BaseWall aObject in intersectedWalls)
+                foreach (Elements.BaseWall aObject in intersectedWalls)
                 {
                     // After we removed, we will update it now.
                     AddOneWall(aObject, foil, IntersectionMode.Always, false, true, affectedWalls);
@@ -855,7 +855,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                 foreach (Brivelin.CyAEC.Model.IntersectionWall intersectionWall in w.intersectedWalls)
                 {
-                    Elements.Wall.BaseWall baseWall = ((BaseObject)foil).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.Wall.BaseWall;
+                    Elements.BaseWall baseWall = ((BaseObject)foil).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
                     // The lookup may give null for a missing wall, but this loop does not check
                     // for it.
                     if (fromChange)
@@ -875,13 +875,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                 if (fromChange)
                 {
-                    foreach (Elements.Wall.BaseWall aObject in intersectedWalls)
+                    foreach (Elements.BaseWall aObject in intersectedWalls)
                     {
                         CyAEC.Elements.Wall.WallIntersector.L(aObject);
                     }
                 }
 
-                foreach (Elements.Wall.BaseWall aObject in intersectedWalls)
+                foreach (Elements.BaseWall aObject in intersectedWalls)
                 {
                     // After we removed, we will update it now.
                     AddOneWall(aObject, foil, IntersectionMode.Always, true, true, affectedWalls);
@@ -900,7 +900,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// Updates the specified wall ( POSSIBLY DELETED OR MOVED ).
         /// </summary>
         /// <param name="w">Base wall to update.</param>
-        public static void UpdateOneWall(Elements.Wall.BaseWall w, BFoil foil, CyAEC.Model.BStory story, bool transformed, BaseObjectCollList affectedWalls)
+        public static void UpdateOneWall(Elements.BaseWall w, BFoil foil, CyAEC.Model.BStory story, bool transformed, BaseObjectCollList affectedWalls)
         {
             // if not fixed, we clear it first, otherwise
             // it was fixed, we just leave as is
@@ -912,7 +912,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             // need to clear the intersects before cloning
             foreach (Brivelin.CyAEC.Model.IntersectionWall intersectionWall in w.intersectedWalls)
             {
-                Elements.Wall.BaseWall baseWall = ((BaseObject)foil).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.Wall.BaseWall;
+                Elements.BaseWall baseWall = ((BaseObject)foil).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
                 if (null != baseWall)
                 {
                     if (!baseWall.HasFixedIntersection(w))
@@ -931,7 +931,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             // The moved wall is added to the list so it is rebuilt along with its neighbours.
             M(w, intersectedWalls);
 
-            foreach (Elements.Wall.BaseWall aObject in intersectedWalls)
+            foreach (Elements.BaseWall aObject in intersectedWalls)
             {
                 // Adjust walls
                 AddOneWall(aObject, foil, IntersectionMode.Always, true, true, affectedWalls, transformed);
@@ -943,7 +943,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// is on, otherwise the walls found around w plus the walls found around those. The second
         /// level goes into wallsLevel2 when that list is given, and into walls when it is not.
         /// </summary>
-        public static void CreateIntersectedWallsList(Elements.Wall.BaseWall w, BFoil foil, CyAEC.Model.BStory story, BaseObjectCollList walls, BaseObjectCollList wallsLevel2)
+        public static void CreateIntersectedWallsList(Elements.BaseWall w, BFoil foil, CyAEC.Model.BStory story, BaseObjectCollList walls, BaseObjectCollList wallsLevel2)
         {
             if (null == foil)
                 return;
@@ -955,7 +955,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                 foreach (BaseObject bObj in ((BGroup)foil).BaseObjectList)
                 {
-                    Elements.Wall.BaseWall w2 = bObj as Elements.Wall.BaseWall;
+                    Elements.BaseWall w2 = bObj as Elements.BaseWall;
                     if (null != w2)
                     {
                         M(w2, walls);
@@ -973,7 +973,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                     foreach (BaseObject bObj in walls2)
                     {
-                        Elements.Wall.BaseWall w2 = bObj as Elements.Wall.BaseWall;
+                        Elements.BaseWall w2 = bObj as Elements.BaseWall;
                         if (null != w2)
                         {
                             if (!walls3.Contains(w2))
@@ -981,7 +981,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 BaseObjectCollList walls4 = L(w2, foil, story, false);
                                 if (null != walls4)
                                 {
-                                    foreach (Elements.Wall.BaseWall aObject in walls4)
+                                    foreach (Elements.BaseWall aObject in walls4)
                                     {
                                         // if not found then add
                                         if (!walls.Contains(aObject))
