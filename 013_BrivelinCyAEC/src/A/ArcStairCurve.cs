@@ -260,6 +260,14 @@ namespace A
                 return 1;
             return 0;
         }
+        /// <summary>
+        /// Whether the point lies on this arc (the W test without its distance).
+        /// </summary>
+        internal bool O(double x, double y, double tolerance)
+        {
+            double distance = 0;
+            return W(x, y, tolerance, ref distance);
+        }
         internal override bool W(double x, double y, double tolerance, ref double distance)
         {
             double d = 57.29577951308232;

@@ -162,13 +162,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             int iLast = elements.Count - 1;
             for (int i = 0; i < elements.Count; i++) {
                 CurveBaseEle ele = elements[i];
-                ele.ia = null;
-                ele.ib = null;
+                ele.mNextElement = null;
+                ele.mPrevElement = null;
                 if (i < iLast) {
-                    ele.ia = elements[i + 1];
+                    ele.mNextElement = elements[i + 1];
                 }
                 if (i > 0) {
-                    ele.ib = elements[i - 1];
+                    ele.mPrevElement = elements[i - 1];
                 }
             }
         }
@@ -524,9 +524,9 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             try {
                 if (!SC1.L) { return false; }
                 if (I == elements.Count) {
-                    int add = elements.Add(new XR());
+                    int add = elements.Add(new LinearStairCurve());
                 } else {
-                    elements[I] = new XR();
+                    elements[I] = new LinearStairCurve();
                 }
                 bool b = elements[I].SetElement(SC1.OL, SC1.NL, SC1.XL, SC1.IL);
                 elements[I].SetStartX(length);
@@ -582,9 +582,9 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal bool dAskBogen(int iRows, MJ dwl1, double dRadius, double dA) {
             try {
                 if (iRows == elements.Count) {
-                    int add = elements.Add(new NR());
+                    int add = elements.Add(new ArcStairCurve());
                 } else {
-                    elements[iRows] = new NR();
+                    elements[iRows] = new ArcStairCurve();
                 }
                 bool b = elements[iRows].SetElement(dwl1.OL, dwl1.NL, dwl1.XL, dwl1.IL);
                 elements[iRows].M(dRadius, dA);
@@ -597,7 +597,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         // Tangente an 2 Boegen
-        internal bool dAskLW(NR wr1, NR wr2, out MJ dl1) {
+        internal bool dAskLW(ArcStairCurve wr1, ArcStairCurve wr2, out MJ dl1) {
             dl1 = new MJ();
 
             Vector2 wr1e = new Vector2(wr1.O);
@@ -609,8 +609,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             MJ dl1m = new MJ();
             MJ dl1m1 = new MJ();
 
-            double drwr1 = Util.Abs(wr1.ig);
-            double drwr2 = Util.Abs(wr2.ig);
+            double drwr1 = Util.Abs(wr1.mRadius);
+            double drwr2 = Util.Abs(wr2.mRadius);
 
             pm.x = wr2a.x - wr1e.x;
             pm.y = wr2a.y - wr1e.y;
@@ -706,7 +706,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         internal bool dAskE(double dR, MJ a, out CurveBaseEle B) {
-            B = new NR();
+            B = new ArcStairCurve();
             if (a.YL() < 1e-8) {
                 return false;
             }
@@ -757,7 +757,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         internal bool dAskP(double dR, MJ a, out CurveBaseEle B) {
-            B = new NR();
+            B = new ArcStairCurve();
             if (a.YL() < 1e-8) {
                 return false;
             }
@@ -805,7 +805,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         internal bool dAskL(MJ dw1, MJ dw2, out CurveBaseEle B) {
-            B = new NR();
+            B = new ArcStairCurve();
             MJ a = new MJ(dw1);
             MJ b = new MJ(dw2);
             double dA = dGetAngle(a, b);       // Winkel
@@ -840,7 +840,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         // Bogen halbieren
-        internal bool snackelt(double dRadius, NR pArc) {
+        internal bool snackelt(double dRadius, ArcStairCurve pArc) {
             elements.Clear();
             if (Util.Abs(dRadius) < 1e-8) {
                 return false;
@@ -848,15 +848,15 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             MJ SCN = new MJ();
 
             double dble = 2.0 * Math.PI;
-            if (Util.Abs(pArc.ig) < 1e-8) {
+            if (Util.Abs(pArc.mRadius) < 1e-8) {
                 return false;
             }
             SCN.p1.CopyValuesFrom(pArc.O);
-            if (!pArc.GetPositionXY(pArc.ie / 2.0, ref SCN.p2)) {
+            if (!pArc.GetPositionXY(pArc.mLength / 2.0, ref SCN.p2)) {
                 return false;
             }
             double dd;
-            if (pArc.ig > 1e-8) // Linksbogen
+            if (pArc.mRadius > 1e-8) // Linksbogen
             {
                 // Left arc: the tangent at the mid point is the radius direction minus 90 degrees,
                 // put into [0, 2π).
@@ -876,34 +876,34 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                     dd = dd - dble; // Quadrant 1, 2 -> Win >= 0  < 360
                 }
             }
-            NR R1 = new NR(pArc);
+            ArcStairCurve R1 = new ArcStairCurve(pArc);
             R1.ht = SCN.p2.x;
             R1.hu = SCN.p2.y;
-            R1.ie = pArc.ie / 2;
-            R1.ih = pArc.ih / 2;
+            R1.mLength = pArc.mLength / 2;
+            R1.mAngle = pArc.mAngle / 2;
             R1.hv = dd;
-            length = length + pArc.ie / 2;
+            length = length + pArc.mLength / 2;
             int a = elements.Add(R1);
             return true;
         }
 
         // Bogen Veraendern
-        internal bool SetBowCurve(int iRows, double dHalb, NR pBo) {
+        internal bool SetBowCurve(int iRows, double dHalb, ArcStairCurve pBo) {
             try {
                 if (Util.Abs(dHalb) < 1e-8) {
                     return false;
                 }
                 MJ SCN = new MJ();
 
-                if (Util.Abs(pBo.ig) < 1e-8) {
+                if (Util.Abs(pBo.mRadius) < 1e-8) {
                     return false;
                 }
-                elements[iRows] = new NR(pBo);
-                NR BO = (NR)elements[iRows];
-                BO.ie = pBo.ie / 2.0;
-                BO.ih = pBo.ih / 2.0;
+                elements[iRows] = new ArcStairCurve(pBo);
+                ArcStairCurve BO = (ArcStairCurve)elements[iRows];
+                BO.mLength = pBo.mLength / 2.0;
+                BO.mAngle = pBo.mAngle / 2.0;
                 BO.hw = length;
-                length = length + pBo.ie / 2.0;
+                length = length + pBo.mLength / 2.0;
                 return true;
             } catch {
                 return false;
@@ -998,7 +998,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             Vector3 pDirVec1 = new Vector3();
             Vector3 pDirVec2 = new Vector3();
             for (int idx = 0; idx < this.Elements.Count; idx++) {
-                NR pArcElement = this.Elements[idx] as NR;
+                ArcStairCurve pArcElement = this.Elements[idx] as ArcStairCurve;
                 if (pArcElement != null) {
                     if (idx < this.Elements.Count - 1) {
                         CurveBaseEle pNextLine = this.Elements[idx + 1];
@@ -1050,7 +1050,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal bool IsArc(int I) {
             try {
                 if (I >= elements.Count) { return false; }
-                return (elements[I] is NR);
+                return (elements[I] is ArcStairCurve);
             } catch {
                 return false;
             }
@@ -1060,7 +1060,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal bool IsLine(int I) {
             try {
                 if (I >= elements.Count) { return false; }
-                return (elements[I] is XR);
+                return (elements[I] is LinearStairCurve);
             } catch {
                 return false;
             }

@@ -775,7 +775,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			SolidCollList solidCollList = new SolidCollList();
 			foreach (CurveBaseEle element in railCurve.Elements)
 			{
-				if (!(element is A.XR))
+				if (!(element is A.LinearStairCurve))
 				{
 					continue;
 				}

@@ -16,11 +16,11 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
         /// Lines of this length or shorter are rejected by SetElement as degenerate.
         /// </summary>
         internal const double MinLineLen       = 1E-8;
-		internal double      rdWinkel, rdStart;
-		internal double      rdHelpX0,rdHelpY0;
+		internal double      hv, hw;
+		internal double      ht,hu;
         internal object      mTag;
-        internal CurveBaseEle prev, next;
-        internal bool        mIgnore = false;
+        internal CurveBaseEle mPrevElement, mNextElement;
+        internal bool        mEven = false;
 
         /// <summary>
         /// Shortest clipped spline accepted by ClippSpline when testEleOnSpline is set; that check
@@ -38,7 +38,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 
         internal CurveBaseEle (CurveBaseEle e)
         {
-            this.CopyElement (e);
+            this.O (e);
         }
 
 		#endregion
@@ -49,11 +49,11 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
         /// Copies geometry, tag and ignore flag but not the prev and next chain links, so a copied
         /// element is not linked into any chain.
         /// </summary>
-        internal void CopyElement(CurveBaseEle src)
+        internal void O(CurveBaseEle src)
         {
-            rdStart = src.rdStart; rdHelpY0 = src.rdHelpY0; rdHelpX0 = src.rdHelpX0; rdWinkel = src.rdWinkel;
+            hw = src.hw; hu = src.hu; ht = src.ht; hv = src.hv;
             mTag = src.mTag;
-            mIgnore = src.mIgnore;
+            mEven = src.mEven;
         }
 
         public virtual Object Clone ()
@@ -72,10 +72,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			Double dx = x2-x1;
 			Double dy = y2-y1;
 			Double dlen=Util.Sqrt(dx*dx+dy*dy);
-			rdHelpX0=x1;rdHelpY0=y1;
+			ht=x1;hu=y1;
 			if(dlen>MinLineLen)
 			{
-				rdWinkel = Util.Atan2 (dy, dx);
+				hv = Util.Atan2 (dy, dx);
 				return true;
 			}
 			else
@@ -85,7 +85,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// <param name="dStartX">Starting abscissa.</param>
 		public virtual void SetStartX(Double dStartX)
 		{
-			rdStart = dStartX;
+			hw = dStartX;
 		}
 
 		/// <summary>Gets the length of the element.</summary>
@@ -98,7 +98,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// <summary>Checks if x lies within the coordinates of the element.</summary>
 		/// <param name="x">x ordinate.</param>
 		/// <returns>True if x is a valid ordinate of the element, else false.</returns>
-		internal virtual Boolean ContainsX(Double x)
+		internal virtual Boolean L(Double x)
 		{
 			return false;
 		}
@@ -106,7 +106,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// <summary>Normalizes the angle within the element.</summary>
 		/// <param name="a0"></param>
 		/// <param name="a1"></param>
-		internal virtual void Normalize(Double a0, Double a1)
+		internal virtual void M(Double a0, Double a1)
 		{
 		}
 
@@ -130,14 +130,14 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 
 		/// <summary>Get start coordinate of the element.</summary>
 		/// <returns>X value of start coordinate.</returns>
-		internal virtual Double GetStartCoordinate()
+		internal virtual Double P()
 		{
 			return 0;
 		}
 
 		/// <summary>Return the end coordinate of the element.</summary>
 		/// <returns>The ending abscissa of the element</returns>
-		internal virtual Double GetEndCoordinate()
+		internal virtual Double T()
 		{
 			return 0;
 		}
@@ -146,7 +146,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// <param name="dOffset">Offset.</param>
 		/// <param name="dLen">(Out) Parameter value.</param>
 		/// <returns>True if the spline part can be clipped, else false.</returns>
-		internal virtual Boolean ClipAtOffset(Double dOffset, ref Double dLen)
+		internal virtual Boolean H(Double dOffset, ref Double dLen)
 		{
 			return false;
 		}
@@ -158,7 +158,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// <param name="pI3">(Out) Projected point of intersection on the incoming spline part.</param>
 		/// <param name="dToleranz">Tolerance to look for intersections.</param>
 		/// <returns>True if an intersection occured, else false.</returns>
-		internal virtual Boolean IntersectSpline(Vector2 pR1, Vector2 pR2, ref Double pI1, ref Vector2 pI3, Double dToleranz)
+		internal virtual Boolean U(Vector2 pR1, Vector2 pR2, ref Double pI1, ref Vector2 pI3, Double dToleranz)
 		{
 			return false;
 		}
@@ -169,7 +169,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// <param name="p3">Third line parameter.</param>
 		/// <param name="s">(Out) Distance parameter.</param>
 		/// <returns>True if an intersection occured, else false.</returns>
-		internal virtual Boolean IntersectLine(Double p1, Double p2, Double p3, ref Double s)
+		internal virtual Boolean W(Double p1, Double p2, Double p3, ref Double s)
 		{
 			 return false;
 		}
@@ -178,7 +178,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
         /// Transforms the xSpline between distance and parameter space.
         /// </summary>
         /// <param name="commonSpline">the array of intersection points where the spline changes</param>
-        internal virtual Vector3List DivideByXSpline(Vector2List commonSpline)
+        internal virtual Vector3List K(Vector2List commonSpline)
         {
             return null;
         }
@@ -344,7 +344,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			get
 			{
-				return next;
+				return mNextElement;
 			}
 		}
 
@@ -352,7 +352,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			get
 			{
-				return rdStart;
+				return hw;
 			}
 		}
 
@@ -360,7 +360,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			get
 			{ 
-				return rdStart+GetElemLenght();
+				return hw+GetElemLenght();
 			}
 		}
         public Object Tag
