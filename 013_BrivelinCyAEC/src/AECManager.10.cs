@@ -46,7 +46,7 @@ namespace Brivelin.CyAEC
     /// <summary>
     /// Document, view and element tree event handlers
     /// </summary>
-    private sealed partial class AR
+    private sealed partial class DocumentEventListener
       {
 
 

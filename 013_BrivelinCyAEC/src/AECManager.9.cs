@@ -225,13 +225,13 @@ namespace Brivelin.CyAEC
         m_third_index  = -1;
         Brivelin.CyCore.Application.DocManager.DocumentCreated      += new DocumentEventHandler(OnDocumentCreated);
         Brivelin.CyCore.Application.DocManager.DocumentLoading      += new DocumentCancelEventHandler(OnDocumentLoading);
-        Brivelin.CyCore.Application.DocManager.DocumentDeserialized += new DocumentEventHandler(OnDocumentDeserialized);
+        Brivelin.CyCore.Application.DocManager.DocumentDeserialized += new DocumentEventHandler(OnDocumentLoaded);
         Brivelin.CyCore.Application.DocManager.ViewCreated          += new ViewEventHandler(OnViewCreated);
-        Document.RemovingObjects  += new Document.RemoveObjectsEventHandler(OnRemovingObjects);
-        Document.RemovedObjects   += new Document.RemoveObjectsEventHandler(OnRemovedObjects);
-        Document.InsertingObjects += new Document.InsertObjectsEventHandler(OnInsertingObjects);
-        Document.InsertedObjects  += new Document.InsertObjectsEventHandler(OnInsertedObjects);
-        ChunkEditDialog.AddingChunkDataPages += new EventHandler(OnAddingChunkDataPages);
+        Document.RemovingObjects  += new Document.RemoveObjectsEventHandler(OnBeforeRemoveObjects);
+        Document.RemovedObjects   += new Document.RemoveObjectsEventHandler(OnAfterRemoveObjects);
+        Document.InsertingObjects += new Document.InsertObjectsEventHandler(OnBeforeInsertObjects);
+        Document.InsertedObjects  += new Document.InsertObjectsEventHandler(OnAfterInsertObjects);
+        ChunkEditDialog.AddingChunkDataPages += new EventHandler(OnChunkEditDialogCreated);
       }
 
       public int FirstIndex

@@ -384,24 +384,10 @@ namespace Brivelin.CyAEC
             userMaterials.Read();
             
             RegisterAECBaseObjectTypes();
+            RegisterAECBaseProperties();
 
             InitializeAecCustomInsetFileType();
                         
-            // Create AEC category Layout                                                
-
-            IORegister customLayoutIORegister = new IORegister(ResourceHelper.GetString(AecConstants.Resource.INSET_DEFINITION_IOREGISTRY_NAME));
-
-            customLayoutIORegister.Loaders.Add(new LayoutLoader());
-            int customLayoutWriterIndex = customLayoutIORegister.Writers.Add(new LayoutWriter());
-
-            customLayoutIORegister.DefaultPaths.AddSplittedPath(GlobalConfig.AECPaths.GetDefaultPath(), GlobalConfig.GetExeConfigValue(AecConstants.Configuration.CUSTOM_LAYOUT_DEFAULT_PATH_CONFIG_NAME, AecConstants.Configuration.CUSTOM_LAYOUT_DEFAULT_PATH_CONFIG_VALUE_VARIABLE));
-            customLayoutIORegister.UpdateSupportedFileTypes();
-            customLayoutIORegister.FileDetailsFormat = ResourceHelper.GetString(AecConstants.Resource.INSET_DEFINITION_FILE_DETAILS_FORMAT);
-            customLayoutIORegister.UnknownFormat = ResourceHelper.GetString(AecConstants.Resource.INSET_DEFINITION_UNKNOWN_FORMAT);
-
-            // The returned id is kept in fileTypeIds. CustomLayoutFileTypeID and the other id
-            // properties return it, and the Layouts category links to it.
-            fileTypeIds.Layout = IOManager.IORegistry.Add(customLayoutIORegister);
 
             // Create AEC category CustomOpeningConstruction
             IORegister customOpeningConstructionIORegister = new IORegister(ResourceHelper.GetString(AecConstants.Resource.CUSTOM_OPENING_CONSTRUCTION_IOREGISTRY_NAME));
@@ -477,6 +463,37 @@ namespace Brivelin.CyAEC
 
             // Terrain objects are excluded from text label detection.
             TextLabelTool.DetectionArgs.IgnoreTypes.Add(typeof(BaseTerrain));
+
+            RegisterTextVariables();
+            // A new document gets its environment, building, first storey and terrain, and inserted
+            // or removed objects reach the clipping, through these document events.
+            documentEventListener = new DocumentEventListener();
+        }
+
+        private static DocumentEventListener documentEventListener;
+        private static readonly System.Collections.Hashtable m_document_cache = new System.Collections.Hashtable();
+
+        /// <summary>
+        /// Registers the inset (layout) definitions: their IORegister with loader, writer and
+        /// default path, whose id the Layouts category links to.
+        /// </summary>
+        private static void InitializeAecCustomInsetFileType()
+        {
+            // Create AEC category Layout                                                
+
+            IORegister customLayoutIORegister = new IORegister(ResourceHelper.GetString(AecConstants.Resource.INSET_DEFINITION_IOREGISTRY_NAME));
+
+            customLayoutIORegister.Loaders.Add(new LayoutLoader());
+            int customLayoutWriterIndex = customLayoutIORegister.Writers.Add(new LayoutWriter());
+
+            customLayoutIORegister.DefaultPaths.AddSplittedPath(GlobalConfig.AECPaths.GetDefaultPath(), GlobalConfig.GetExeConfigValue(AecConstants.Configuration.CUSTOM_LAYOUT_DEFAULT_PATH_CONFIG_NAME, AecConstants.Configuration.CUSTOM_LAYOUT_DEFAULT_PATH_CONFIG_VALUE_VARIABLE));
+            customLayoutIORegister.UpdateSupportedFileTypes();
+            customLayoutIORegister.FileDetailsFormat = ResourceHelper.GetString(AecConstants.Resource.INSET_DEFINITION_FILE_DETAILS_FORMAT);
+            customLayoutIORegister.UnknownFormat = ResourceHelper.GetString(AecConstants.Resource.INSET_DEFINITION_UNKNOWN_FORMAT);
+
+            // The returned id is kept in fileTypeIds. CustomLayoutFileTypeID and the other id
+            // properties return it, and the Layouts category links to it.
+            fileTypeIds.Layout = IOManager.IORegistry.Add(customLayoutIORegister);
         }
 
         /// <summary>
