@@ -52,5 +52,11 @@ namespace Brivelin.CyAEC {
         /// Nutzerdefinierte Kategorien sind standardm顢ig auf diesen Wert gelegt.
         /// </summary>
         Custom = 99,
+
+        Schrauben = 107,
+
+        HandledesignSet = 108,
+
+        Blockaden = 109,
     }
 }

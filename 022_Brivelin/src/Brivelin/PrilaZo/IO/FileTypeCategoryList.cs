@@ -109,7 +109,7 @@ namespace Brivelin.PrilaZo.IO
         /// This is category ID accessor, so that we can get categories based not only on their raw index.
         /// </summary>
         /// <param name="categoryID">The cstegory ID that we shoudl try to satisfy.</param>
-        public IFileTypeCategory this[FileTypeCategoryType categoryID]
+        public IFileTypeCategory this[Enum categoryID]
         {
             get
             {
@@ -123,7 +123,7 @@ namespace Brivelin.PrilaZo.IO
                         // are skipped.
                         if((Equals(category.CategoryID, categoryID)) || 
                             ((Equals(category.CategoryID, FileTypeCategoryType.Custom)) &&
-                             (category.CustomCategoryID == (int)categoryID)))
+                             (category.CustomCategoryID == Convert.ToInt32(categoryID))))
                         {
                             return category;
                         }
