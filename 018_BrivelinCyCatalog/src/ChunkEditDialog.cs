@@ -60,7 +60,7 @@ namespace Brivelin.CyCatalog
 		/// Creates a new chunk edit dialog for the specified file.
 		/// </summary>
 		/// <param name="path">The path of the object file.</param>
-		public ChunkEditDialog(string path) : base(DialogCreateFlags.Resize | DialogCreateFlags.OkCancel)
+		public ChunkEditDialog(string path) : base(DialogCreateFlags.SizableArrow | DialogCreateFlags.None)
 		{
 			InitializeComponent();
 
@@ -578,11 +578,11 @@ namespace Brivelin.CyCatalog
             this.mPreview.BackgroundColor = System.Drawing.Color.FromArgb(((int)(((byte)(236)))), ((int)(((byte)(233)))), ((int)(((byte)(216)))));
             this.mPreview.BackgroundHighColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(127)))), ((int)(((byte)(127)))), ((int)(((byte)(255)))));
             this.mPreview.BackgroundLowColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(102)))), ((int)(((byte)(0)))));
-            this.mPreview.BackgroundMode = Brivelin.MeltaBex.Public.BackgroundMode.ColorFill;
+            this.mPreview.BackgroundMode = Brivelin.MeltaBex.Public.BackgroundMode.SingleColor;
             this.mPreview.BackgroundTopColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(102)))));
             this.mPreview.BackpicURL = "";
             this.mPreview.CurrentObject = null;
-            this.mPreview.DisplayMode = Brivelin.MeltaBex.Public.DisplayMode.Shaded;
+            this.mPreview.DisplayMode = Brivelin.MeltaBex.Public.DisplayMode.GouraudTextured;
             resources.ApplyResources(this.mPreview, "mPreview");
             this.mPreview.DrawSnapGhost = true;
             this.mPreview.FixedLineColor = System.Drawing.Color.Black;
@@ -640,7 +640,7 @@ namespace Brivelin.CyCatalog
             resources.ApplyResources(this.mZExtendsEditor, "mZExtendsEditor");
             this.mZExtendsEditor.Name = "mZExtendsEditor";
             this.mZExtendsEditor.Value = 1;
-            this.mZExtendsEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.All;
+            this.mZExtendsEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             // 
             // mYExtendsEditor
             // 
@@ -650,7 +650,7 @@ namespace Brivelin.CyCatalog
             resources.ApplyResources(this.mYExtendsEditor, "mYExtendsEditor");
             this.mYExtendsEditor.Name = "mYExtendsEditor";
             this.mYExtendsEditor.Value = 1;
-            this.mYExtendsEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.All;
+            this.mYExtendsEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             // 
             // mXExtendsEditor
             // 
@@ -660,7 +660,7 @@ namespace Brivelin.CyCatalog
             resources.ApplyResources(this.mXExtendsEditor, "mXExtendsEditor");
             this.mXExtendsEditor.Name = "mXExtendsEditor";
             this.mXExtendsEditor.Value = 1;
-            this.mXExtendsEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.All;
+            this.mXExtendsEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             // 
             // mObjectPathLabel
             // 

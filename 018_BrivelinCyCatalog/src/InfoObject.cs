@@ -29,7 +29,7 @@ namespace Brivelin.CyCatalog
         /// Constructor.
         /// </summary>
         public InfoObject()
-            : base(DialogCreateFlags.wsHideOnClose | DialogCreateFlags.wsMovable
+            : base(DialogCreateFlags.IsNonModalDialog | DialogCreateFlags.TitleBar
             )
         {
             //
@@ -48,7 +48,7 @@ namespace Brivelin.CyCatalog
         /// </summary> 
         public InfoObject(string fileName,
             string internalName) 
-            : base(DialogCreateFlags.wsHideOnClose | DialogCreateFlags.wsMovable
+            : base(DialogCreateFlags.IsNonModalDialog | DialogCreateFlags.TitleBar
             )
         {
             //
@@ -154,12 +154,12 @@ namespace Brivelin.CyCatalog
             // Re-entrancy guard. Setting editor values can raise change events that call back into
             // this method.
             if (updatingDialogData)
-                return UpdateDialogDataResult.Skipped;
+                return UpdateDialogDataResult.NoOperation;
 
             // Returns before the flag is set, so a missing object never leaves updatingDialogData
             // stuck at true.
             if (cygPreview.CurrentObject == null)
-                return UpdateDialogDataResult.Failed;
+                return UpdateDialogDataResult.DataInvalid;
 
             updatingDialogData = true;
 
@@ -176,7 +176,7 @@ namespace Brivelin.CyCatalog
                     if (bounds != null)
                         cygPreview.CurrentObject.DefaultZ = numericEditorObjectBase.Value + 0.5 * bounds.z;
                 }
-                ret = UpdateDialogDataResult.Updated;
+                ret = UpdateDialogDataResult.DataValidated;
             }
             else
             {
@@ -190,7 +190,7 @@ namespace Brivelin.CyCatalog
                         numericEditorObjectBase.Value = cygPreview.CurrentObject.DefaultZ -
                             0.5 * bounds.z;
                 }
-                ret = UpdateDialogDataResult.Changed;
+                ret = UpdateDialogDataResult.DialogUpdated;
             }
 
             // Must be reset on every path that set it, or all later updates return Skipped.
@@ -350,11 +350,11 @@ namespace Brivelin.CyCatalog
             this.cygPreview.BackgroundColor = System.Drawing.Color.FromArgb(((int)(((byte)(255)))), ((int)(((byte)(255)))), ((int)(((byte)(255)))));
             this.cygPreview.BackgroundHighColor = System.Drawing.Color.FromArgb(((int)(((byte)(127)))), ((int)(((byte)(127)))), ((int)(((byte)(255)))), ((int)(((byte)(0)))));
             this.cygPreview.BackgroundLowColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(102)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))));
-            this.cygPreview.BackgroundMode = Brivelin.MeltaBex.Public.BackgroundMode.bgmSolidColor;
+            this.cygPreview.BackgroundMode = Brivelin.MeltaBex.Public.BackgroundMode.SingleColor;
             this.cygPreview.BackgroundTopColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(102)))), ((int)(((byte)(0)))));
             this.cygPreview.BackpicURL = "";
             this.cygPreview.CurrentObject = null;
-            this.cygPreview.DisplayMode = Brivelin.MeltaBex.Public.DisplayMode.dsmShadedAndWireFrame;
+            this.cygPreview.DisplayMode = Brivelin.MeltaBex.Public.DisplayMode.FullFeatured;
             resources.ApplyResources(this.cygPreview, "cygPreview");
             this.cygPreview.DrawSnapGhost = true;
             this.cygPreview.FixedLineColor = System.Drawing.Color.Black;
@@ -372,7 +372,7 @@ namespace Brivelin.CyCatalog
             this.cygPreview.Ortho = false;
             this.cygPreview.PhiPsiLocked = false;
             this.cygPreview.PickRadius = 7.5;
-            this.cygPreview.RayAntialias = Brivelin.Preview.AntialiasMode.AntialiasFast;
+            this.cygPreview.RayAntialias = Brivelin.Preview.AntialiasMode.Light;
             this.cygPreview.ShowFaceNormals = false;
             this.cygPreview.ShowVertexNormals = false;
             this.cygPreview.SnapEditing = false;
@@ -383,7 +383,7 @@ namespace Brivelin.CyCatalog
             this.cygPreview.SnapPointsVisible = false;
             this.cygPreview.SnapPointTransparency = 0.25;
             this.cygPreview.SnapRadius = 0.3;
-            this.cygPreview.SnapsOn = Brivelin.MeltaBex.Public.SnapFlags.SnapToFaces | Brivelin.MeltaBex.Public.SnapFlags.SnapToVertices | Brivelin.MeltaBex.Public.SnapFlags.SnapToEdges | Brivelin.MeltaBex.Public.SnapFlags.SnapToAxes;
+            this.cygPreview.SnapsOn = Brivelin.MeltaBex.Public.SnapFlags.SnapOnFaces | Brivelin.MeltaBex.Public.SnapFlags.SnapOnPoints | Brivelin.MeltaBex.Public.SnapFlags.SnapOnEdges | Brivelin.MeltaBex.Public.SnapFlags.SnapOnLines;
             this.cygPreview.TextureBasePath = "";
             this.cygPreview.UIEnabled = true;
             this.cygPreview.Zoom = 100;

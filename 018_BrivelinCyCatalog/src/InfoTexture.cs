@@ -24,7 +24,7 @@ namespace Brivelin.CyCatalog
 		///   cref="InfoTexture"/> class.
 		/// </summary>
 		public InfoTexture()
-			: base(DialogCreateFlags.Standard)
+			: base(DialogCreateFlags.None)
 		{
 			this.InitializeComponent();
 			this.Icon = VersionResources.AppIcon;
@@ -55,7 +55,7 @@ namespace Brivelin.CyCatalog
 		///   <para>May be equal to 'null'.</para>
 		/// </param>
 		public InfoTexture(string fileName, string internalName, ImageData imageDatabaseObject)
-			: base(DialogCreateFlags.Standard)
+			: base(DialogCreateFlags.None)
 		{
 			this.InitializeComponent();
 			this.Icon = VersionResources.AppIcon;
@@ -151,7 +151,7 @@ namespace Brivelin.CyCatalog
 			// Guards against re-entry: changing control values below can raise events that call
 			// back into this method while it is still running.
 			if (this.updatingDialogData == true)
-				return UpdateDialogDataResult.None;
+				return UpdateDialogDataResult.NoOperation;
 
 			this.updatingDialogData = true;
 			UpdateDialogDataResult retValue;
@@ -165,7 +165,7 @@ namespace Brivelin.CyCatalog
 					this.texture.Width  = nedWidth.Value;
 				}
 
-				retValue = UpdateDialogDataResult.Success;
+				retValue = UpdateDialogDataResult.DataValidated;
 			}
 			else
 			{
@@ -178,7 +178,7 @@ namespace Brivelin.CyCatalog
 
 				// Loading the controls reports Failure and only the save direction reports
 				// Success, so callers can tell which direction ran from the result.
-				retValue = UpdateDialogDataResult.Failure;
+				retValue = UpdateDialogDataResult.DialogUpdated;
 			}
 
 			this.updatingDialogData = false;
@@ -323,7 +323,7 @@ namespace Brivelin.CyCatalog
 			this.nedHeight.MinValue = 0.0001;
 			this.nedHeight.Name = ("nedHeight");
 			this.nedHeight.Value = 1;
-			this.nedHeight.ValueType = Brivelin.CyGUI.Controls.NumericValueType.UnsignedInteger;
+			this.nedHeight.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			// 
 			// nedWidth
 			// 
@@ -333,7 +333,7 @@ namespace Brivelin.CyCatalog
 			this.nedWidth.MinValue = 0.0001;
 			this.nedWidth.Name = ("nedWidth");
 			this.nedWidth.Value = 1;
-			this.nedWidth.ValueType = Brivelin.CyGUI.Controls.NumericValueType.UnsignedInteger;
+			this.nedWidth.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			// 
 			// lblHeight
 			// 

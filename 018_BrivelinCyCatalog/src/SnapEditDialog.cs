@@ -24,7 +24,7 @@ namespace Brivelin.CyCatalog
 
 		string path;
 		public SnapEditDialog(string path)
-			: base(DialogCreateFlags.OKCancel | DialogCreateFlags.Help) {
+			: base(DialogCreateFlags.None | DialogCreateFlags.HelpButton) {
 			InitializeComponent();
 			this.path = path;
 			// Local copy of the preview's snap points, rebuilt by UpdateDialogData. Its indices
@@ -75,12 +75,12 @@ namespace Brivelin.CyCatalog
 			preview.ShowAll();
 			
 			// Sync the check marks with the snap flags the preview starts with.
-			if ((preview.SnapsOn & Brivelin.MeltaBex.Public.SnapFlags.PointSnapping) == Brivelin.MeltaBex.Public.SnapFlags.PointSnapping)
+			if ((preview.SnapsOn & Brivelin.MeltaBex.Public.SnapFlags.SnapOnPoints) == Brivelin.MeltaBex.Public.SnapFlags.SnapOnPoints)
 				options.ContextMenu.MenuItems[0].Checked = true;
 			else
 				options.ContextMenu.MenuItems[0].Checked = false;
 
-			if ((preview.SnapsOn & Brivelin.MeltaBex.Public.SnapFlags.EdgeSnapping) == Brivelin.MeltaBex.Public.SnapFlags.EdgeSnapping)
+			if ((preview.SnapsOn & Brivelin.MeltaBex.Public.SnapFlags.SnapOnEdges) == Brivelin.MeltaBex.Public.SnapFlags.SnapOnEdges)
 				options.ContextMenu.MenuItems[1].Checked = true;
 			else
 				options.ContextMenu.MenuItems[1].Checked = false;
@@ -159,37 +159,37 @@ namespace Brivelin.CyCatalog
 
 		private void OnInfoClicked(object sender, System.EventArgs e)
 		{
-			CyListDialog dlg = new CyListDialog(DialogCreateFlags.OKCancel);
+			CyListDialog dlg = new CyListDialog(DialogCreateFlags.None);
 			if (System.Windows.Forms.DialogResult.OK == dlg.ShowDialog(this, settings))
 				settings.ApplyToPreview(preview);
 		}
 
 		private void OnMenuSnapPoints(object sender, System.EventArgs e)
 		{
-			if ((preview.SnapsOn & Brivelin.MeltaBex.Public.SnapFlags.PointSnapping) == Brivelin.MeltaBex.Public.SnapFlags.PointSnapping)
+			if ((preview.SnapsOn & Brivelin.MeltaBex.Public.SnapFlags.SnapOnPoints) == Brivelin.MeltaBex.Public.SnapFlags.SnapOnPoints)
 			{
 				// Subtraction clears the bit only because this branch runs when the flag is set.
 				// Outside this check it would corrupt the other flags.
-				preview.SnapsOn -= Brivelin.MeltaBex.Public.SnapFlags.PointSnapping;
+				preview.SnapsOn -= Brivelin.MeltaBex.Public.SnapFlags.SnapOnPoints;
 				options.ContextMenu.MenuItems[0].Checked = false;
 			}
 			else
 			{
-				preview.SnapsOn |= Brivelin.MeltaBex.Public.SnapFlags.PointSnapping;
+				preview.SnapsOn |= Brivelin.MeltaBex.Public.SnapFlags.SnapOnPoints;
 				options.ContextMenu.MenuItems[0].Checked = true;
 			}
 		}
 
 		private void OnMenuSnapEdge(object sender, System.EventArgs e)
 		{
-			if ((preview.SnapsOn & Brivelin.MeltaBex.Public.SnapFlags.EdgeSnapping) == Brivelin.MeltaBex.Public.SnapFlags.EdgeSnapping)
+			if ((preview.SnapsOn & Brivelin.MeltaBex.Public.SnapFlags.SnapOnEdges) == Brivelin.MeltaBex.Public.SnapFlags.SnapOnEdges)
 			{
-				preview.SnapsOn -= Brivelin.MeltaBex.Public.SnapFlags.EdgeSnapping;
+				preview.SnapsOn -= Brivelin.MeltaBex.Public.SnapFlags.SnapOnEdges;
 				options.ContextMenu.MenuItems[1].Checked = false;
 			}
 			else
 			{
-				preview.SnapsOn |= Brivelin.MeltaBex.Public.SnapFlags.EdgeSnapping;
+				preview.SnapsOn |= Brivelin.MeltaBex.Public.SnapFlags.SnapOnEdges;
 				options.ContextMenu.MenuItems[1].Checked = true;
 			}
 		}
@@ -224,7 +224,7 @@ namespace Brivelin.CyCatalog
 			if (updatingDialogData) return 0;
 			updatingDialogData = true;
 			UpdateDialogDataResult result;
-			if (updateDialogData)	result = UpdateDialogDataResult.DisplayDataInitialized;
+			if (updateDialogData)	result = UpdateDialogDataResult.DataValidated;
 			else
 			{
 				// Pulls every point from the preview again instead of patching the copy, so
@@ -238,7 +238,7 @@ namespace Brivelin.CyCatalog
 				}
 				
 				UpdateSnapPointList();
-				result = UpdateDialogDataResult.DisplayDataRetrieved;
+				result = UpdateDialogDataResult.DialogUpdated;
 			}
 
 			EnableEditButtons();
@@ -335,11 +335,11 @@ namespace Brivelin.CyCatalog
 			this.preview.BackgroundColor = System.Drawing.Color.FromArgb(((int)(((byte)(236)))), ((int)(((byte)(233)))), ((int)(((byte)(216)))), 255);
 			this.preview.BackgroundHighColor = System.Drawing.Color.FromArgb(((int)(((byte)(127)))), ((int)(((byte)(127)))), ((int)(((byte)(255)))), 0);
 			this.preview.BackgroundLowColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(102)))), ((int)(((byte)(0)))), 0);
-			this.preview.BackgroundMode = Brivelin.MeltaBex.Public.BackgroundMode.SolidColor;
+			this.preview.BackgroundMode = Brivelin.MeltaBex.Public.BackgroundMode.SingleColor;
 			this.preview.BackgroundTopColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(102)))), ((int)(((byte)(0)))));
 			this.preview.BackpicURL = "";
 			this.preview.CurrentObject = null;
-			this.preview.DisplayMode = Brivelin.MeltaBex.Public.DisplayMode.Mode3D;
+			this.preview.DisplayMode = Brivelin.MeltaBex.Public.DisplayMode.FullFeatured;
 			resources.ApplyResources(this.preview, "preview");
 			this.preview.DrawSnapGhost = true;
 			this.preview.FixedLineColor = System.Drawing.Color.Black;
@@ -356,7 +356,7 @@ namespace Brivelin.CyCatalog
 			this.preview.Ortho = false;
 			this.preview.PhiPsiLocked = false;
 			this.preview.PickRadius = 7.5F;
-			this.preview.RayAntialias = Brivelin.Preview.AntialiasMode.Two;
+			this.preview.RayAntialias = Brivelin.Preview.AntialiasMode.Light;
 			this.preview.ShowFaceNormals = false;
 			this.preview.ShowVertexNormals = false;
 			this.preview.SnapEditing = false;
@@ -367,8 +367,8 @@ namespace Brivelin.CyCatalog
 			this.preview.SnapPointsVisible = false;
 			this.preview.SnapPointTransparency = 0.25F;
 			this.preview.SnapRadius = 0.3;
-			this.preview.SnapsOn = ((Brivelin.MeltaBex.Public.SnapFlags)(((Brivelin.MeltaBex.Public.SnapFlags.PointSnapping | Brivelin.MeltaBex.Public.SnapFlags.EdgeSnapping) 
-            | Brivelin.MeltaBex.Public.SnapFlags.FaceSnapping | Brivelin.MeltaBex.Public.SnapFlags.ObjectSnapping)));
+			this.preview.SnapsOn = ((Brivelin.MeltaBex.Public.SnapFlags)(((Brivelin.MeltaBex.Public.SnapFlags.SnapOnPoints | Brivelin.MeltaBex.Public.SnapFlags.SnapOnEdges) 
+            | Brivelin.MeltaBex.Public.SnapFlags.SnapOnFaces | Brivelin.MeltaBex.Public.SnapFlags.SnapOnAll)));
 			this.preview.TextureBasePath = "";
 			this.preview.UIEnabled = true;
 			this.preview.Zoom = 100;
@@ -426,7 +426,7 @@ namespace Brivelin.CyCatalog
 			resources.ApplyResources(this.extendsX, "extendsX");
 			this.extendsX.Name = "extendsX";
 			this.extendsX.Value = 1;
-			this.extendsX.ValueType = Brivelin.CyGUI.Controls.NumericValueType.FloatValue;
+			this.extendsX.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			// 
 			// extendsY
 			// 
@@ -436,7 +436,7 @@ namespace Brivelin.CyCatalog
 			resources.ApplyResources(this.extendsY, "extendsY");
 			this.extendsY.Name = "extendsY";
 			this.extendsY.Value = 1;
-			this.extendsY.ValueType = Brivelin.CyGUI.Controls.NumericValueType.FloatValue;
+			this.extendsY.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			// 
 			// extendsZ
 			// 
@@ -446,12 +446,12 @@ namespace Brivelin.CyCatalog
 			resources.ApplyResources(this.extendsZ, "extendsZ");
 			this.extendsZ.Name = "extendsZ";
 			this.extendsZ.Value = 1;
-			this.extendsZ.ValueType = Brivelin.CyGUI.Controls.NumericValueType.FloatValue;
+			this.extendsZ.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			// 
 			// filePath
 			// 
 			this.filePath.BackColor = System.Drawing.Color.Transparent;
-			this.filePath.ForeColor = System.Windows.Forms.SystemColors.ControlText;
+			this.filePath.ForeColor = System.Drawing.SystemColors.ControlText;
 			resources.ApplyResources(this.filePath, "filePath");
 			this.filePath.Name = "filePath";
 			// 

@@ -11,10 +11,12 @@ namespace Brivelin.CyCatalog
         { if (s_aData == null) { 
 			string strResourceName = "Q3lDYXRhbG9nJA=="; byte[] aNameBytes = Convert.FromBase64String(strResourceName);
 			strResourceName = Encoding.UTF8.GetString(aNameBytes, 0, aNameBytes.Length); Stream cStream = Assembly.GetExecutingAssembly().GetManifestResourceStream(strResourceName);
+		// The blob is not in the sources: with no stream there is nothing to decode.
 		// The table is loaded once by the static constructor. Every Get call reads from this same
 		// array.
-		s_aData = A.KP.L(97L, cStream); } } public StringTable() { } internal static string Get(int nOffset)
-        {   int nLength = 0;
+		if (cStream != null) s_aData = A.KP.L(97L, cStream); } } public StringTable() { } internal static string Get(int nOffset)
+        {   if (s_aData == null) return "#" + nOffset;
+            int nLength = 0;
             // Each entry starts with a length prefix. A clear top bit means a one-byte length of 0
             // to 127.
             if ((s_aData[nOffset] & 0x80) == 0)

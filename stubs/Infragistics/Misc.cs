@@ -21,6 +21,8 @@ namespace Infragistics.Win.Misc
         public bool UseAppStyling { get; set; }
         public Appearance ContentAreaAppearance { get; set; } = new Appearance();
         public Appearance HeaderAppearance { get; set; } = new Appearance();
+        /// <summary>The group box's own back colour.</summary>
+        public System.Drawing.Color BackColorInternal { get { return BackColor; } set { BackColor = value; } }
     }
 
     /// <summary>A panel; its client area is the panel itself.</summary>

@@ -83,5 +83,30 @@ namespace Infragistics.Win.UltraWinToolTip
         public ToolTipDisplayStyle DisplayStyle { get; set; }
         public ToolTipImage ToolTipImage { get; set; }
         public void SetToolTip(Control control, string text) { tip.SetToolTip(control, text); }
+        public Appearance Appearance { get; set; } = new Appearance();
+        private readonly Dictionary<Control, UltraToolTipInfo> infos = new Dictionary<Control, UltraToolTipInfo>();
+        /// <summary>The tool tip settings of a control, made on first use; its text shows on hover.</summary>
+        public UltraToolTipInfo GetUltraToolTip(Control control)
+        {
+            UltraToolTipInfo info;
+            if (!infos.TryGetValue(control, out info))
+            {
+                info = new UltraToolTipInfo(tip, control);
+                infos.Add(control, info);
+            }
+            return info;
+        }
+    }
+
+    /// <summary>The tool tip of one control: title and text go to the Windows Forms tool tip.</summary>
+    public class UltraToolTipInfo
+    {
+        private readonly ToolTip tip;
+        private readonly Control control;
+        private string text = string.Empty;
+        internal UltraToolTipInfo(ToolTip tip, Control control) { this.tip = tip; this.control = control; }
+        public string ToolTipTitle { get { return tip.ToolTipTitle; } set { tip.ToolTipTitle = value ?? string.Empty; } }
+        public string ToolTipText { get { return text; } set { text = value ?? string.Empty; tip.SetToolTip(control, text); } }
+        public string ToolTipTextFormatted { get { return text; } set { ToolTipText = value; } }
     }
 }

@@ -19,6 +19,25 @@ namespace Brivelin.CyCore.Settings
             idxWalkthrough = dataObjects.Add(new WalkthroughSettings());
         }
 
+        /// <summary>
+        /// The view and 3D snap settings a preview control shows now.
+        /// </summary>
+        public VisuSettings(Brivelin.Preview.BrivelinPreview preview)
+            : this()
+        {
+            View.RetrieveFromPreview(preview);
+            Snap3d.RetrieveFromPreview(preview);
+        }
+
+        /// <summary>
+        /// Gives the view and 3D snap settings to a preview control.
+        /// </summary>
+        public void ApplyToPreview(Brivelin.Preview.BrivelinPreview preview)
+        {
+            View.ApplyToPreview(preview);
+            Snap3d.ApplyToPreview(preview);
+        }
+
         public ViewSettings View
         {
             get { return dataObjects[idxView] as ViewSettings; }

@@ -256,7 +256,7 @@ namespace Brivelin.CyCatalog.Addresses {
 		/// <param name="filter">The filter settings.</param>
 		/// <returns>true, if the postal code range matches the min/max postal codes provided in the filter argument.</returns>
 		private bool FilterPostalCode(string postalCode, AddressDataFilter filter) {
-			if (filter.PostalCodeSearchOptions == PostalCodeType.AllPostalCodes)
+			if (filter.PostalCodeSearchOptions == PostalCodeSearchOption.All)
 				return true;
 
 			if (string.IsNullOrEmpty(postalCode))

@@ -7,6 +7,7 @@ namespace Brivelin.CyCatalog.ChunkData
     using CyGUI;
     using CyUtil;
     using CyUtil.IO;
+    using ResourceHelper = Brivelin.CyCatalog.ResourceHelper;
     using MeltaBex.Files;
 
     /// <summary>
@@ -273,7 +274,7 @@ namespace Brivelin.CyCatalog.ChunkData
                 if (_comboObjectType.SelectedIndex >= 0)
                     _fileInfo.ObjectType = (CygObjectType) _comboObjectType.SelectedIndex;
                 else
-                    _fileInfo.ObjectType = CygObjectType.Organ;
+                    _fileInfo.ObjectType = CygObjectType.NotSpecified;
                 _fileInfo.AdditionalInfo = _txtbInfoAdditional.Text;               
                 _fileInfo.Comment = _txtbInfoComment.Text;                 
                 // Product fields are stored from the controls whose names say Company.

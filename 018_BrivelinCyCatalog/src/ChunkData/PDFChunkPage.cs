@@ -9,6 +9,7 @@ namespace Brivelin.CyCatalog.ChunkData
     using CyGUI.Controls;
     using CyUtil;
     using CyUtil.IO;
+    using ResourceHelper = Brivelin.CyCatalog.ResourceHelper;
     using Brivelin.CyGUI;
 
 

@@ -96,8 +96,8 @@ namespace Brivelin.CyCatalog.ChunkData
     {
       try
       {
-        IORegister register = IOManager.IORegistry[CyFileType.CySymbol];
-        CyOpenFileDialog fileDialog = new CyOpenFileDialog(CyFileType.CySymbol, register.Loaders);
+        IORegister register = IOManager.IORegistry[CyFileType.Symbol];
+        CyOpenFileDialog fileDialog = new CyOpenFileDialog(CyFileType.Symbol, register.Loaders);
         if(DialogResult.OK == fileDialog.ShowDialog())
         {
           // Only loaders that are SymbolLoader instances are used; any other chosen loader leaves

@@ -15,6 +15,7 @@ namespace Brivelin.MeltaBex.Public
     SnapOnEdges = 2,
     SnapOnFaces = 4,
     SnapOnLines = 8,
-    SnapOnAll = 15
+    SnapOnAll = 15,
+    Grid = 16
   };
 }
