@@ -9,6 +9,7 @@ using Brivelin.CyGUI.Controls.CatalogTreeView;
 using Brivelin.CyCatalog.ProducerCatalog;
 using Brivelin.CyCatalog;
 using Brivelin.PrilaZo;
+using A;
 
 namespace Brivelin.CyCatalog.ProducerCatalog
 {
@@ -888,7 +889,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                         if (item.PreviewDescription.ToLower().Contains(_Filter.SearchString))
                         {
                             cNode.PostalCode = xPathNavigator.GetAttribute(CP.L(16134), "");
-                            if ((_Filter.Type & PostalCodeFilterType.PostalCodeEqual) == PostalCodeFilterType.PostalCodeEqual)
+                            if ((_Filter.Type & ProducerFilterType.LowerPostalCode) == ProducerFilterType.LowerPostalCode)
                             {
                                 // Compares the producer's postal code with the lower bound one
                                 // character at a time, as a string; the first differing character
@@ -913,7 +914,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                             // Both bounds are checked only when both flags are set in the filter
                             // type; either check can clear flag, and a cleared flag drops the
                             // producer.
-                            if ((_Filter.Type & PostalCodeFilterType.PostalCodeLower) == PostalCodeFilterType.PostalCodeLower)
+                            if ((_Filter.Type & ProducerFilterType.UpperPostalCode) == ProducerFilterType.UpperPostalCode)
                             {
                                 // Same character-wise comparison against the upper bound: the
                                 // first character where the code exceeds the bound rejects it.
@@ -1103,7 +1104,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                   catalogTreeNodeCategory.RootDirectory = _RootPath;
                   // Categories and products both read their ID from the same attribute.
                   catalogTreeNodeCategory.CategoryDBID = _ProductNodes.Current.GetAttribute(this.m_ProductDBIDAttribute, "");
-                  catalogTreeNodeCategory.CategoryType = CatalogTreeNodeCategoryType.SubCategory;
+                  catalogTreeNodeCategory.CategoryType = CatalogTreeNodeCategoryType.CatalogIncluded;
                 return catalogTreeNodeCategory;
             }
             return null;

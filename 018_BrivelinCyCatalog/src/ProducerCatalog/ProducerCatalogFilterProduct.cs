@@ -26,7 +26,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
         public ProducerCatalogFilterProduct(string ID, string searchString, CatalogFilterEnum Enum, bool filterCompanies) : base(ID, searchString)
         {
             filterType = Enum;
-            _producerList = new ProducerSearchQuery(GlobalConfig.DatabasePath).GetCompanyNames(filterCompanies);			
+            _producerList = new AccessProvider(GlobalConfig.DatabasePath).GetProducerNodes(filterCompanies);			
         }
         #endregion
         #region PublicProperties

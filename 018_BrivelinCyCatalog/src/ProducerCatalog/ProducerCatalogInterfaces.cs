@@ -499,8 +499,8 @@ namespace Brivelin.CyCatalog.ProducerCatalog
             ArrayList returnList    = new ArrayList();
 
             docList = GetDocNamesPath(mediaPath);
-            AP producerDb = new AP(GlobalConfig.DatabasePath);
-            producerList = producerDb.L();
+            AccessProvider producerDb = new AccessProvider(GlobalConfig.DatabasePath);
+            producerList = producerDb.GetProducerNodes();
 
             if(docList.Count > 0)
             {
@@ -510,7 +510,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                     {
                         foreach(CatalogTreeNodeProducerInfo producer in producerList)
                         {
-                            if(producerDb.og(producer, info.Name) && returnList.Contains(info) == false)
+                            if(producerDb.CheckNodeForFilter(producer, info.Name) && returnList.Contains(info) == false)
                                 returnList.Add(info);
                         }
                     }
@@ -542,8 +542,8 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                 {
                     // Both the database read and GetDocNames run inside the try. A database
                     // failure is logged and caches an empty list.
-                    AP producerDb = new AP(GlobalConfig.DatabasePath);
-                    producerList = producerDb.L();
+                    AccessProvider producerDb = new AccessProvider(GlobalConfig.DatabasePath);
+                    producerList = producerDb.GetProducerNodes();
                     docList = GetDocNames();
 
                     if(docList.Count > 0)
@@ -554,7 +554,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                             {
                                 foreach(CatalogTreeNodeProducerInfo producer in producerList)
                                 {
-                                    if(producerDb.og(producer, info.Name))
+                                    if(producerDb.CheckNodeForFilter(producer, info.Name))
                                     {
                                         if(returnList.Contains(info) == false)
                                             returnList.Add(info);

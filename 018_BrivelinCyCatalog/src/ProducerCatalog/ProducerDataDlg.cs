@@ -461,7 +461,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
 
     private void OnButtonLoadLogo(object sender, System.EventArgs e)
     {
-      CyOpenFileDialog dialog = new CyOpenFileDialog(CyFileType.CyPicture, IOManager.IORegistry [CyFileType.CyPicture].Loaders);
+      CyOpenFileDialog dialog = new CyOpenFileDialog(CyFileType.Image, IOManager.IORegistry [CyFileType.Image].Loaders);
       dialog.InitialFolder = new FileSystemFolder(GlobalConfig.DatabasePath);
 
       if (dialog.ShowDialog(this) == System.Windows.Forms.DialogResult.OK)
@@ -474,7 +474,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
 
     private void OnButtonReset(object sender, System.EventArgs e)
     {
-      CyOpenFileDialog dialog = new CyOpenFileDialog(CyFileType.CyPicture, IOManager.IORegistry [CyFileType.CyPicture].Loaders);
+      CyOpenFileDialog dialog = new CyOpenFileDialog(CyFileType.Image, IOManager.IORegistry [CyFileType.Image].Loaders);
       dialog.InitialFolder = new FileSystemFolder(GlobalConfig.DatabasePath);
 
       if (dialog.ShowDialog(this) == System.Windows.Forms.DialogResult.OK)
