@@ -94,7 +94,7 @@ namespace Brivelin.CyCatalog
 		#region Producer-Catalog Dataelements
 		//
 		private Brivelin.CyGUI.Controls.CatalogTreeView.CatalogTreeView _catalogTreeViewDataBase;
-		private ProducerDataElements _producerDataElementsDataBase;
+		private AccessProvider _producerDataElementsDataBase;
 		private DatabaseDataElements _knowledgeDataBase;
 		//
 		private ProducerCatalogFilterProduct _databaseFilter;
@@ -1140,7 +1140,7 @@ namespace Brivelin.CyCatalog
 				// angeforderten Produkt-Array abfragen
 				// und wiedergabe modellieren
 				//
-				TreeNode foundRootNode = _producerDataElementsDataBase.QueryProductFromDatabase(_databaseFilter, false);
+				TreeNode foundRootNode = _producerDataElementsDataBase.FillTreeView(_databaseFilter, false);
 				// A null result leaves the tree unchanged; an empty result shows a single No
 				// results found node.
 				if (foundRootNode != null)
@@ -1196,7 +1196,7 @@ namespace Brivelin.CyCatalog
 				//
 				//
 				ArrayList foundRootNodeList
-				= _producerDataElementsDataBase.GetProductsOrProducersFromDatabase(
+				= _producerDataElementsDataBase.GetProducerNodesByFilter(
 				auxFilterFromSearchEvent as ProducerCatalogFilterProducer);
 
 
@@ -1510,10 +1510,10 @@ namespace Brivelin.CyCatalog
 		{
 			// The producer data is created lazily the first time it is needed.
 			if (_producerDataElementsDataBase == null)
-				_producerDataElementsDataBase = new ProducerDataElements(GlobalConfig.DatabasePath);
+				_producerDataElementsDataBase = new AccessProvider(GlobalConfig.DatabasePath);
 
 			ArrayList productList
-			= _producerDataElementsDataBase.GetNextOrProductsOrModels(inTreeNode, _databaseFilter);
+			= _producerDataElementsDataBase.GetProductNodes(inTreeNode, _databaseFilter);
 			//
 			if (_databaseFilter.Type != CatalogFilterEnum.Textphrase)
 			{
@@ -1527,7 +1527,7 @@ namespace Brivelin.CyCatalog
 					productList.Insert(0, pdinf);
 				}
 				//
-				productList.Insert(0, _producerDataElementsDataBase.CreateUp(((CatalogTreeNode)inTreeNode).RootDirectory));
+				productList.Insert(0, _producerDataElementsDataBase.GetCompanyNode(((CatalogTreeNode)inTreeNode).RootDirectory));
 			}
 			
 			
@@ -1623,14 +1623,14 @@ namespace Brivelin.CyCatalog
 			//
 			if (_producerDataElementsDataBase == null)
 				_producerDataElementsDataBase
-					= new ProducerDataElements(GlobalConfig.DatabasePath);
+					= new AccessProvider(GlobalConfig.DatabasePath);
 
 			//
 			// alle Hersteller
 			//
 
 			ArrayList productList = null;
-			if (inCategoryNode.CategoryType == CatalogTreeNodeCategoryType.Architectcatalog)
+			if (inCategoryNode.CategoryType == CatalogTreeNodeCategoryType.ExternalDefined)
 			{
 				// Architect-catalog nodes carry an UpObject in AdvancedDataContainer, as built by
 				// TransformUPList.
@@ -1655,7 +1655,7 @@ namespace Brivelin.CyCatalog
 					}
 					//
 					//
-					productList = _producerDataElementsDataBase.CategoryListArchitect(_auxObject.ID, null);
+					productList = _producerDataElementsDataBase.GetNodeList(_auxObject.ID, null);
 					//
 					_catalogTreeViewDataBase.ShowNodeListForParentNode(productList, selectedNode, true);
 				}// die Produktebene
@@ -1663,10 +1663,10 @@ namespace Brivelin.CyCatalog
 			}
 			//
 			else
-				if (inCategoryNode.CategoryType == CatalogTreeNodeCategoryType.Producercatalog)
+				if (inCategoryNode.CategoryType == CatalogTreeNodeCategoryType.CatalogIncluded)
 				{
 					productList
-					= _producerDataElementsDataBase.GetProductsOrProducersFromDatabase(inCategoryNode, _databaseFilter);
+					= _producerDataElementsDataBase.GetProductNodes(inCategoryNode, _databaseFilter);
 
 					//
 					_catalogTreeViewDataBase.ShowNodeListForParentNode( productList, selectedNode, true);
@@ -1685,10 +1685,10 @@ namespace Brivelin.CyCatalog
 			//
 			if (_producerDataElementsDataBase == null)
 				_producerDataElementsDataBase
-					= new ProducerDataElements(GlobalConfig.DatabasePath);
+					= new AccessProvider(GlobalConfig.DatabasePath);
 			//
 			ArrayList productList
-			= _producerDataElementsDataBase.GetNextOrProductsOrModels(inProductNode, _databaseFilter);
+			= _producerDataElementsDataBase.GetProductNodes(inProductNode, _databaseFilter);
 			//
 			if (productList.Count > 0)
 			{
@@ -1722,7 +1722,7 @@ namespace Brivelin.CyCatalog
 			if (myProducerInfoForm.DataChanged)
 			{
 				// refresh tree!
-				_producerDataElementsDataBase.WriteProducerChanges(inArchitectNode);
+				_producerDataElementsDataBase.FillCompanyNode(inArchitectNode);
 			}
 		}
 		//
@@ -1737,7 +1737,7 @@ namespace Brivelin.CyCatalog
 		private void onInvokeFilter(bool auxProducerType, bool auxProductType, bool auxArchitectType)
 		{
 			if (_producerDataElementsDataBase == null)
-				_producerDataElementsDataBase = new ProducerDataElements(GlobalConfig.DatabasePath);
+				_producerDataElementsDataBase = new AccessProvider(GlobalConfig.DatabasePath);
 
 			// The flags are checked in order, and only the first true one loads. With all three
 			// false the tree keeps its content.
@@ -1745,7 +1745,7 @@ namespace Brivelin.CyCatalog
 			{
 				_catalogTreeViewDataBase.ClearTree();
 				ArrayList databaseObjProducerList
-				= _producerDataElementsDataBase.GetProducersFromDatabase();
+				= _producerDataElementsDataBase.GetProducerNodes();
 				//
 				_catalogTreeViewDataBase.ShowNodeList(databaseObjProducerList, true);
 			}
@@ -1796,7 +1796,7 @@ namespace Brivelin.CyCatalog
 						CatalogTreeNodeCategory auxCatalogTreeNodeCategory
 						= new CatalogTreeNodeCategory();
 						//
-						auxCatalogTreeNodeCategory.CategoryType = CatalogTreeNodeCategoryType.Architectcatalog;
+						auxCatalogTreeNodeCategory.CategoryType = CatalogTreeNodeCategoryType.ExternalDefined;
 						auxCatalogTreeNodeCategory.NodeType = CatalogTreeNodeType.Category;
 						auxCatalogTreeNodeCategory.PreviewDescription = inUPItem.Preview;
 						//

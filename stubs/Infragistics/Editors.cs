@@ -20,6 +20,7 @@ namespace Infragistics.Win
         public object DataValue { get; set; }
         public string DisplayText { get; set; }
         public string ForceApplyResources { get; set; }
+        public object Tag { get; set; }
         /// <summary>The look of the item; its Image (an image list index or an Image) is drawn before the text.</summary>
         public Appearance Appearance { get; set; }
         public override string ToString() { return DisplayText ?? Convert.ToString(DataValue); }
@@ -75,17 +76,18 @@ namespace Infragistics.Win.UltraWinEditors
         protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); ValueChanged?.Invoke(this, e); }
     }
 
-    /// <summary>The items of an option set; adding or removing one rebuilds the radio buttons.</summary>
+    /// <summary>The items of an option set or value list; in an option set adding or removing one rebuilds the radio buttons.</summary>
     public class ValueListItemsCollection : List<ValueListItem>
     {
         private readonly UltraOptionSet owner;
         internal ValueListItemsCollection(UltraOptionSet owner) { this.owner = owner; }
-        public new void Add(ValueListItem item) { base.Add(item); owner.Rebuild(); }
+        public new int Add(ValueListItem item) { base.Add(item); owner?.Rebuild(); return Count - 1; }
         public ValueListItem Add(object dataValue, string displayText) { var i = new ValueListItem(dataValue, displayText); Add(i); return i; }
-        public new void AddRange(IEnumerable<ValueListItem> items) { base.AddRange(items); owner.Rebuild(); }
-        public new bool Remove(ValueListItem item) { bool r = base.Remove(item); owner.Rebuild(); return r; }
-        public void Remove(int index) { base.RemoveAt(index); owner.Rebuild(); }
+        public new void AddRange(IEnumerable<ValueListItem> items) { base.AddRange(items); owner?.Rebuild(); }
+        public new bool Remove(ValueListItem item) { bool r = base.Remove(item); owner?.Rebuild(); return r; }
+        public void Remove(int index) { base.RemoveAt(index); owner?.Rebuild(); }
     }
+
 
     /// <summary>A column of radio buttons, one per item; Value is the data value of the checked one.</summary>
     public class UltraOptionSet : Panel, System.ComponentModel.ISupportInitialize
@@ -205,5 +207,23 @@ namespace Infragistics.Win.UltraWinEditors
                 Items.Add(new ValueListItem(info, info.ToString()));
             }
         }
+    }
+}
+
+namespace Infragistics.Win
+{
+    using Infragistics.Win.UltraWinEditors;
+
+    public enum ValueListSortStyle { None, Ascending, Descending }
+
+    /// <summary>The items a drop-down offers and how they are sorted.</summary>
+    public class ValueList
+    {
+        public ValueList() { ValueListItems = new ValueListItemsCollection(null); }
+        public ValueList(int key) : this() { }
+        public ValueListItemsCollection ValueListItems { get; }
+        public ValueListSortStyle SortStyle { get; set; }
+        public int DropDownListWidth { get; set; }
+        public int MaxDropDownItems { get; set; }
     }
 }

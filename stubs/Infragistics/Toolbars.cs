@@ -35,6 +35,8 @@ namespace Infragistics.Win.UltraWinToolbars
         public string ToolTipText { get; set; }
         public string CustomizerCaption { get; set; }
         public int Width { get; set; }
+        public int MinWidth { get; set; }
+        public int MaxWidth { get; set; }
         public string StatusText { get; set; }
         public string Category { get; set; }
         public ToolDisplayStyle DisplayStyle { get; set; }
@@ -100,6 +102,15 @@ namespace Infragistics.Win.UltraWinToolbars
     {
         public ControlContainerTool(string key) : base(key) { }
         public Control Control { get; set; }
+    }
+
+    /// <summary>A drop-down list of the items of its value list; choosing one raises the manager's ToolValueChanged.</summary>
+    public class ComboBoxTool : ToolBase
+    {
+        public ComboBoxTool(string key) : base(key) { }
+        public Infragistics.Win.ValueList ValueList { get; set; } = new Infragistics.Win.ValueList();
+        public int MaxLength { get; set; }
+        public object SelectedItem { get; set; }
     }
 
     public class PopupMenuTool : ToolBase
@@ -241,6 +252,13 @@ namespace Infragistics.Win.UltraWinToolbars
     }
     public delegate void ToolClickEventHandler(object sender, ToolClickEventArgs e);
 
+    public class ToolEventArgs : EventArgs
+    {
+        public ToolEventArgs(ToolBase tool) { Tool = tool; }
+        public ToolBase Tool { get; }
+    }
+    public delegate void ToolEventHandler(object sender, ToolEventArgs e);
+
     /// <summary>Holds the tools and the ribbon; the dock area of the top edge shows them.</summary>
     public class UltraToolbarsManager : Component, ISupportInitialize
     {
@@ -266,6 +284,8 @@ namespace Infragistics.Win.UltraWinToolbars
         private bool visible = true;
         public bool Visible { get { return visible; } set { visible = value; RequestRefresh(); } }
         public event ToolClickEventHandler ToolClick;
+        public event ToolEventHandler ToolValueChanged;
+        internal void OnToolValueChanged(ToolBase tool) { ToolValueChanged?.Invoke(this, new ToolEventArgs(tool)); }
 
         public void BeginInit() { }
         public void EndInit() { RequestRefresh(); }
@@ -423,6 +443,21 @@ namespace Infragistics.Win.UltraWinToolbars
             }
             var image = ImageOf(shared, false) ?? shared.AppearancesSmall.AppearanceOnToolbar?.GetImage(manager.ImageListSmall);
             bool imageOnly = image != null && (shared.DisplayStyle == ToolDisplayStyle.Default || shared.DisplayStyle == ToolDisplayStyle.ImageOnlyOnToolbars);
+            if (root is ComboBoxTool combo)
+            {
+                var box = new ToolStripComboBox { DropDownStyle = ComboBoxStyle.DropDownList, ToolTipText = shared.ToolTipText };
+                if (shared.Width > 0) box.Size = new Size(shared.Width, box.Height);
+                var items = new List<Infragistics.Win.ValueListItem>(combo.ValueList.ValueListItems);
+                if (combo.ValueList.SortStyle != Infragistics.Win.ValueListSortStyle.None)
+                {
+                    items.Sort((a, b) => string.Compare(a.ToString(), b.ToString(), StringComparison.CurrentCulture));
+                    if (combo.ValueList.SortStyle == Infragistics.Win.ValueListSortStyle.Descending) items.Reverse();
+                }
+                foreach (var i in items) box.Items.Add(i);
+                if (combo.SelectedItem != null) box.SelectedItem = combo.SelectedItem;
+                box.SelectedIndexChanged += (s, e) => { combo.SelectedItem = box.SelectedItem; manager.OnToolValueChanged(combo); };
+                return box;
+            }
             if (root is LabelTool)
             {
                 return new ToolStripLabel(shared.Caption, image) { DisplayStyle = imageOnly ? ToolStripItemDisplayStyle.Image : ToolStripItemDisplayStyle.ImageAndText, ToolTipText = shared.ToolTipText };
