@@ -513,12 +513,12 @@ namespace Brivelin.CyAEC.Elements
             }
         }
 
-        internal override void AfterTransform(Matrix4 matrix)
+        internal void AfterTransform(Matrix4 matrix)
         {
             RebuildSurfaces();
         }
 
-        internal override void TransformGeometry(Matrix4 matrix)
+        internal override void TransformRoof(Matrix4 matrix)
         {
             RoofStyleProperties props = RoofProps as RoofStyleProperties;
             if (props != null)
@@ -531,7 +531,8 @@ namespace Brivelin.CyAEC.Elements
                             x.Transform(matrix);
                 }
             }
-            base.TransformGeometry(matrix);
+            base.TransformRoof(matrix);
+            AfterTransform(matrix);
         }
 
         public override BStory ParentStory

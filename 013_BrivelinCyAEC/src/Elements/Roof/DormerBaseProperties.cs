@@ -561,7 +561,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// Maps a clicked face to its section, then selects that section's dialog page and
 		/// material.
 		/// </summary>
-		internal override void PickedObjectInPreview(object Sender, IObjectPickedEventArgs e)
+		internal override void OnPreviewObjectPicked(object Sender, IObjectPickedEventArgs e)
 		{
 			try
 			{
@@ -623,7 +623,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 			}
 		}
 
-		internal override void PickedEdgeInPreview(object Sender, IObjectPickedEventArgs e)
+		internal override void OnPreviewObjectClicked(object Sender, IObjectPickedEventArgs e)
 		{
 		}
 
