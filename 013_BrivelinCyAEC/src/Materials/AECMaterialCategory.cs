@@ -71,6 +71,16 @@ namespace Brivelin.CyAEC.Materials
 			userMaterial = isUserMaterial;
 		}
 
+		/// <summary>
+		/// Gives the materials read from the database options their visual materials. The visual
+		/// materials of 025 carry no ambient colour of their own, so there is nothing to sync.
+		/// </summary>
+		internal void ReadOptions(bool syncAmbientColors)
+		{
+			foreach (AECMaterial material in appliedMaterials)
+				material.LoadVisuMaterial();
+		}
+
 		/// <summary> Gets or sets the name. </summary>
 		public string Name { get { return name; } set { name = value; } }
 		/// <summary> Gets the parent category. </summary>

@@ -570,6 +570,7 @@ namespace Brivelin.CyAEC.Materials
                 else    // Non-leaf category -> browse this category.
                 {
                     AECMaterialCategory parentOfCurrentCategory = new AECMaterialCategory(catname, parent);                    
+                    parentOfCurrentCategory.SetUserMaterial(isUserMaterial);
                     parent.Children.Add(parentOfCurrentCategory);
                     ReadDatabaseBranch(configChildCat.Categories, parentOfCurrentCategory, isUserMaterial);
                 }
