@@ -377,7 +377,7 @@ namespace Brivelin.CyCatalog
 
 				subDirectories[8] = value;
 
-				if (currentCategory == CatalogCategoryType.AEC)
+				if (currentCategory == CatalogCategoryType.AECElements)
 				{
 					UpdateListView();
 				}
@@ -578,7 +578,7 @@ namespace Brivelin.CyCatalog
 				// fokusiert das AEC-Verzeichnis
 				// 
 				case "fiberAEC":
-					currentCategory = CatalogCategoryType.AEC;
+					currentCategory = CatalogCategoryType.AECElements;
 					UpdateListView();
 					//
 					if (SystemConfig.IsDwmCompositionEnabled) this.Refresh();
@@ -644,12 +644,12 @@ namespace Brivelin.CyCatalog
 					// gives the new view.
 					if (((Infragistics.Win.UltraWinToolbars.StateButtonTool)(this.myToolbarsManager.Tools["fiberProductView"])).Checked)
 					{
-						listView.CatalogView = CatalogViewType.Details;
+						listView.CatalogView = CatalogViewType.SmallItems;
 						_listViewDataBase.View = View.SmallIcon;
 					}
 					else
 					{
-						listView.CatalogView = CatalogViewType.LargeIcon;
+						listView.CatalogView = CatalogViewType.LargeItems;
 						_listViewDataBase.View = View.LargeIcon;
 					}
 					//
@@ -824,7 +824,7 @@ namespace Brivelin.CyCatalog
 			//
 			if ((suppressedDialogFlags & SuppressedDialogFlags.Object) == SuppressedDialogFlags.Object)
 			{
-				if (IOManager.GetTypeOfFile(inArguments.Item.FileName) == CyFileType.Assembly)
+				if (IOManager.GetTypeOfFile(inArguments.Item.FileName) == CyFileType.Object)
 				{
 					return;
 				}
@@ -1072,13 +1072,13 @@ namespace Brivelin.CyCatalog
 					return;
 				}
 
-				if (listTag.NodeType == CatalogTreeNodeType.Modell)
+				if (listTag.NodeType == CatalogTreeNodeType.Information)
 				{
 					onItem12_PreviewModelEvent((CatalogTreeNodeInfo)listTag, selectedNode);
 					return;
 				}
 
-				if (listTag.NodeType == CatalogTreeNodeType.Architect)
+				if (listTag.NodeType == CatalogTreeNodeType.Producer)
 				{
 					onItem12_PreviewArchitectEvent((CatalogTreeNodeProducer)listTag, selectedNode);
 				}
@@ -1153,7 +1153,7 @@ namespace Brivelin.CyCatalog
 					{
 						// add dummy information
 						CatalogTreeNodeInfo infoString = new CatalogTreeNodeInfo();
-						infoString.NodeType = CatalogTreeNodeType.Modell;
+						infoString.NodeType = CatalogTreeNodeType.Information;
 						infoString.PreviewDescription = ResourceHelper.GetString("No results found.");
 
 						//
@@ -1212,7 +1212,7 @@ namespace Brivelin.CyCatalog
 					{
 						// add dummy information
 						CatalogTreeNodeInfo infoString = new CatalogTreeNodeInfo();
-						infoString.NodeType = CatalogTreeNodeType.Modell;
+						infoString.NodeType = CatalogTreeNodeType.Information;
 
 						//
 						infoString.PreviewDescription = ResourceHelper.GetString("No results found.");
@@ -1284,7 +1284,7 @@ namespace Brivelin.CyCatalog
 				// Other types keep the previous category.
 				switch (selectedProduct.ProductType)
 				{
-					case CyFileType.Assembly:
+					case CyFileType.Object:
 						currentCategory = CatalogCategoryType.Objects;
 						break;
 					case CyFileType.Image:
@@ -1488,7 +1488,7 @@ namespace Brivelin.CyCatalog
 					{
 						if (wex.ErrorCode == -2147467259)
 						{
-							Logging.Log(this, "Sichtausgabe", wex.Message, LoggingType.System);
+							Logging.Log(this, "Sichtausgabe", wex.Message, LoggingType.Error);
 						}
 
 						// The message is shown for every Win32Exception; the error code only
@@ -1498,7 +1498,7 @@ namespace Brivelin.CyCatalog
 					catch (System.Exception ex)
 					{
 						DialogResult result = MessageBox.Show(ex.Message);
-						Logging.Log(this, "Sichtausgabe", ex.Message, LoggingType.System);
+						Logging.Log(this, "Sichtausgabe", ex.Message, LoggingType.Error);
 					}
 					#endregion
 				}
@@ -1562,21 +1562,21 @@ namespace Brivelin.CyCatalog
 					// index set by the last matching check.
 					if (auxNode is CatalogTreeNodeCategory)
 					{
-						lvi.ImageIndex = (int)ProducerCatImageIndex.Folder;
+						lvi.ImageIndex = (int)ProducerCatImageIndex.Category;
 					}
 					//
 
 					//
 					if (auxNode is CatalogTreeNodeProducer)
 					{
-						lvi.ImageIndex = (int)ProducerCatImageIndex.Producer;
+						lvi.ImageIndex = (int)ProducerCatImageIndex.Company;
 
 					}
 					//
 					if (auxNode is CatalogTreeNodeProduct)
 					{
 						//
-						lvi.ImageIndex = (int) ProducerCatImageIndex.Assembly;
+						lvi.ImageIndex = (int) ProducerCatImageIndex.Product;
 						ILoaderPreviewProvider previewProvider = IOManager.FindLoaderByExtension(((CatalogTreeNodeProduct)auxNode).AssemblyDrawingPath) as ILoaderPreviewProvider;
 						if (previewProvider != null)
 						{
@@ -1602,12 +1602,12 @@ namespace Brivelin.CyCatalog
 					//
 					if (auxNode is CatalogTreeNodeInfo)
 					{
-						lvi.ImageIndex = ((int)ProducerCatImageIndex.InformationNode);
+						lvi.ImageIndex = ((int)ProducerCatImageIndex.Information);
 					}
 					//
 					if (auxNode is CatalogTreeNodeProducerInfo)
 					{
-						lvi.ImageIndex = (int)ProducerCatImageIndex.InformationProducer;
+						lvi.ImageIndex = (int)ProducerCatImageIndex.Company;
 					}
 					//
 					_listViewDataBase.Items.Add(lvi);
@@ -1914,7 +1914,7 @@ namespace Brivelin.CyCatalog
 			CyFileType auxFileType;
 			auxFileType = IOManager.GetTypeOfFile(inFilePath);
 			//
-			if (auxFileType == CyFileType.Assembly)
+			if (auxFileType == CyFileType.Object)
 			{
 
 				InfoObject io = new InfoObject(inFilePath, inFileName);
@@ -1940,7 +1940,7 @@ namespace Brivelin.CyCatalog
 			if (auxFileType == CyFileType.Material)
 			{
 				MaterialHandler _materialHandler = new MaterialHandler(inFilePath);
-				if (_materialHandler.ShowDialog(this.Parent.Parent, DialogCreateFlags.ModalApplDialog) == DialogResult.OK)
+				if (_materialHandler.ShowDialog(this.Parent.Parent, DialogCreateFlags.None) == DialogResult.OK)
 				{
 					listView.UpdateListView();
 				}
@@ -1958,7 +1958,7 @@ namespace Brivelin.CyCatalog
 		private void onProductPreview(CatalogTreeNodeProduct inCatalogTreeNodeProduct)
 		{
 			//
-			if (inCatalogTreeNodeProduct.ProductType == CyFileType.Assembly)
+			if (inCatalogTreeNodeProduct.ProductType == CyFileType.Object)
 			{
 				InfoObject io = new InfoObject(inCatalogTreeNodeProduct.AssemblyDrawingPath, String.Empty);
 				if (io.ShowDialog() == DialogResult.OK)
@@ -1977,7 +1977,7 @@ namespace Brivelin.CyCatalog
 			if (inCatalogTreeNodeProduct.ProductType == CyFileType.Material)
 			{
 				//
-				if (new MaterialHandler(inCatalogTreeNodeProduct.AssemblyDrawingPath).ShowDialog(Brivelin.CyCore.Application.MDIWindow, DialogCreateFlags.ModalApplDialog) == DialogResult.OK)
+				if (new MaterialHandler(inCatalogTreeNodeProduct.AssemblyDrawingPath).ShowDialog(Brivelin.CyCore.Application.MDIWindow, DialogCreateFlags.None) == DialogResult.OK)
 				{
 					listView.UpdateListView();
 				}
@@ -2000,7 +2000,7 @@ namespace Brivelin.CyCatalog
 				// AEC shares the object menu. Categories without a case, such as Graphics2D, get
 				// no context menu.
 				case CatalogCategoryType.Objects:
-				case CatalogCategoryType.AEC:
+				case CatalogCategoryType.AECElements:
 					this.ContextMenu =objectContextMenu;
 					break;
 				case CatalogCategoryType.Materials:
@@ -2294,13 +2294,13 @@ namespace Brivelin.CyCatalog
 
 		private void SearchProducts()
 		{
-			CyFileType searchType = CyFileType.Undefined;
+			CyFileType searchType = CyFileType.Unknown;
 
 			switch (currentCategory)
 			{
 				case CatalogCategoryType.Objects:
-				case CatalogCategoryType.AEC:
-					searchType = CyFileType.Assembly;
+				case CatalogCategoryType.AECElements:
+					searchType = CyFileType.Object;
 					break;
 				case CatalogCategoryType.Graphics2D:
 					searchType = CyFileType.Graphics2D;
@@ -2309,7 +2309,7 @@ namespace Brivelin.CyCatalog
 
 
 			// Any other category leaves searchType Undefined, and nothing opens.
-			if (searchType == CyFileType.Assembly || searchType == CyFileType.Graphics2D)
+			if (searchType == CyFileType.Object || searchType == CyFileType.Graphics2D)
 			{
 				CyOpenFileDialog myOpenFileDialog
 				= new CyOpenFileDialog(searchType, IOManager.IORegistry[searchType].Loaders);
@@ -2416,7 +2416,7 @@ namespace Brivelin.CyCatalog
 		private Boolean onCanProductSearch()
 		{
 			if (currentCategory == CatalogCategoryType.Objects ||
-					currentCategory == CatalogCategoryType.AEC ||
+					currentCategory == CatalogCategoryType.AECElements ||
 					currentCategory == CatalogCategoryType.Graphics2D)
 				return true;
 
@@ -2431,8 +2431,8 @@ namespace Brivelin.CyCatalog
 			switch (currentCategory)
 			{
 				case CatalogCategoryType.Objects:
-				case CatalogCategoryType.AEC:
-					return IOManager.IORegistry[CyFileType.Assembly].LoadableFileTypes;
+				case CatalogCategoryType.AECElements:
+					return IOManager.IORegistry[CyFileType.Object].LoadableFileTypes;
 				case CatalogCategoryType.Textures:
 				case CatalogCategoryType.Symbols2D:
 				case CatalogCategoryType.Backgrounds:
@@ -2592,7 +2592,7 @@ namespace Brivelin.CyCatalog
 			// 
 			this.listView.AutoUpdate = true;
 			this.listView.BorderStyle = System.Windows.Forms.BorderStyle.None;
-			this.listView.CatalogView = Brivelin.CyGUI.Controls.CatalogViewType.LargeIcon;
+			this.listView.CatalogView = Brivelin.CyGUI.Controls.CatalogViewType.LargeItems;
 			this.listView.CurrentPath = "";
 			resources.ApplyResources(this.listView, "listView");
 			this.listView.Name = "listView";

@@ -10,6 +10,7 @@ using Infragistics.Win;
 using Infragistics.Win.Misc;
 using Infragistics.Win.UltraWinEditors;
 using Infragistics.Win.UltraWinTree;
+using CatalogTreeView = Brivelin.CyGUI.Controls.CatalogTreeView;
 
 namespace Brivelin.CyCatalog
 {
@@ -256,9 +257,9 @@ namespace Brivelin.CyCatalog
         /// </summary>
         private void InitializeProducerHistory()
         {
-            ProducerHistory history = new ProducerHistory(GlobalConfig.DatabasePath);
-            ArrayList array = history.GetAllProducerHistory();
-            producerCatalogFilter = history.GetFilterProducers(true);
+            AccessProvider history = new AccessProvider(GlobalConfig.DatabasePath);
+            ArrayList array = history.GetProducerNodes();
+            producerCatalogFilter = history.GetProducerNodes(true);
             UltraTreeNode item = new UltraTreeNode(ResourceHelper.GetString("ProducerCatalog_DefaultProducers"));  
             UltraTreeNode node2 = new UltraTreeNode(ResourceHelper.GetString("ProducerCatalog_HistoryProducers"));
 
@@ -736,7 +737,7 @@ namespace Brivelin.CyCatalog
 						}
 						// Every change is written straight back to the database so the ticks last
 						// between sessions.
-						ProducerHistory.SetFilterProducers(producerCatalogFilter);
+						AccessProvider.SaveToRoster(producerCatalogFilter);
 					}
 				}
 			}

@@ -7,7 +7,7 @@ using System.Windows.Forms;
 
 namespace Infragistics.Win.Misc
 {
-    public enum GroupBoxBorderStyle { Default, None, Rectangular3D, RectangularDouble, RectangularSolid, RectangularInset, RoundedEtched, HeaderDouble, HeaderSolid, Rounded, RectangularDoubleSolid }
+    public enum GroupBoxBorderStyle { Default, None, Rectangular3D, RectangularDouble, RectangularSolid, RectangularInset, RoundedEtched, HeaderDouble, HeaderSolid, Rounded, RectangularDoubleSolid, RoundedSoftBorder }
     public enum SplitButtonDisplayStyle { Default, DropDownButtonOnly, SplitButton }
     public enum SplitButtonStyle { Default, PopupMenu, Popup }
 

@@ -50,12 +50,93 @@ namespace Infragistics.Win.UltraWinEditors
     /// <summary>A text box; its value is its text.</summary>
     public class UltraTextEditor : TextBox, System.ComponentModel.ISupportInitialize
     {
+        public UltraTextEditor() { ButtonsRight = new EditorButtonsCollection(this); }
         public void BeginInit() { }
         public void EndInit() { }
         public event EventHandler ValueChanged;
         public object Value { get { return Text; } set { Text = Convert.ToString(value); } }
         protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); ValueChanged?.Invoke(this, e); }
+        public bool ShowOverflowIndicator { get; set; }
+        /// <summary>The buttons at the right edge of the text box.</summary>
+        public EditorButtonsCollection ButtonsRight { get; }
+        public event BeforeEditorButtonDropDownEventHandler BeforeEditorButtonDropDown;
+        /// <summary>Closes the drop-downs of all its buttons.</summary>
+        public void CloseEditorButtonDropDowns() { foreach (EditorButtonBase b in ButtonsRight) (b as DropDownEditorButton)?.CloseUp(); }
+        internal bool OnBeforeDropDown(EditorButtonBase button)
+        {
+            var e = new BeforeEditorButtonDropDownEventArgs(button);
+            BeforeEditorButtonDropDown?.Invoke(this, e);
+            return !e.Cancel;
+        }
     }
+
+    /// <summary>A button of a text editor, shown as a small button inside its right edge.</summary>
+    public class EditorButtonBase
+    {
+        internal readonly Button Shown = new Button { Dock = DockStyle.Right, Width = 18, Text = "...", TabStop = false, Cursor = Cursors.Default };
+        public EditorButtonBase(string key) { Key = key; }
+        public string Key { get; set; }
+        public object Tag { get; set; }
+        public UltraTextEditor Editor { get; internal set; }
+    }
+
+    /// <summary>A button that drops its control down below the editor; closing it raises AfterCloseUp.</summary>
+    public class DropDownEditorButton : EditorButtonBase
+    {
+        private static readonly Dictionary<Control, DropDownEditorButton> owners = new Dictionary<Control, DropDownEditorButton>();
+        private Control control;
+        private ToolStripDropDown dropDown;
+        public DropDownEditorButton(string key) : base(key) { Shown.Text = "\u25BE"; Shown.Click += (s, e) => DropDown(); }
+        public Control Control
+        {
+            get { return control; }
+            set { if (control != null) owners.Remove(control); control = value; if (value != null) owners[value] = this; }
+        }
+        public event EditorButtonEventHandler AfterCloseUp;
+        /// <summary>The button whose drop-down shows the control.</summary>
+        public static DropDownEditorButton FromControl(Control control)
+        {
+            DropDownEditorButton button;
+            return control != null && owners.TryGetValue(control, out button) ? button : null;
+        }
+        public void DropDown()
+        {
+            if (control == null || Editor == null || !Editor.OnBeforeDropDown(this)) return;
+            dropDown = new ToolStripDropDown { AutoClose = true, Padding = Padding.Empty };
+            dropDown.Items.Add(new ToolStripControlHost(control) { AutoSize = false, Size = control.Size, Margin = Padding.Empty });
+            dropDown.Closed += (s, e) => { dropDown.Items.Clear(); dropDown = null; AfterCloseUp?.Invoke(this, new EditorButtonEventArgs(this)); };
+            dropDown.Show(Editor, new Point(0, Editor.Height));
+        }
+        public void CloseUp() { dropDown?.Close(); }
+    }
+
+    /// <summary>The buttons of an editor by index or key.</summary>
+    public class EditorButtonsCollection : List<EditorButtonBase>
+    {
+        private readonly UltraTextEditor owner;
+        internal EditorButtonsCollection(UltraTextEditor owner) { this.owner = owner; }
+        public EditorButtonBase this[string key] { get { return Find(b => b.Key == key); } }
+        public new void Add(EditorButtonBase button) { button.Editor = owner; base.Add(button); owner.Controls.Add(button.Shown); }
+    }
+
+    public class EditorButtonEventArgs : EventArgs
+    {
+        public EditorButtonEventArgs(EditorButtonBase button) { Button = button; }
+        public EditorButtonBase Button { get; }
+    }
+    public delegate void EditorButtonEventHandler(object sender, EditorButtonEventArgs e);
+
+    public class CancelableEditorButtonEventArgs : EditorButtonEventArgs
+    {
+        public CancelableEditorButtonEventArgs(EditorButtonBase button) : base(button) { }
+        public bool Cancel { get; set; }
+    }
+
+    public class BeforeEditorButtonDropDownEventArgs : CancelableEditorButtonEventArgs
+    {
+        public BeforeEditorButtonDropDownEventArgs(EditorButtonBase button) : base(button) { }
+    }
+    public delegate void BeforeEditorButtonDropDownEventHandler(object sender, BeforeEditorButtonDropDownEventArgs e);
 
     /// <summary>A combo box of the installed font families; its value is the chosen name.</summary>
     public class UltraFontNameEditor : ComboBox, System.ComponentModel.ISupportInitialize

@@ -21,6 +21,13 @@ namespace Infragistics.Win.Misc
         public GroupBoxHeaderPosition HeaderPosition { get; set; }
         public GroupBoxViewStyle ViewStyle { get; set; }
         public UIElementBorderStyle HeaderBorderStyle { get; set; }
+        public GroupBoxBorderStyle BorderStyle { get; set; }
+        public Appearance ContentAreaAppearance { get; set; } = new Appearance();
+        public Appearance HeaderAppearance { get; set; } = new Appearance();
+        public GroupBoxExpansionIndicator ExpansionIndicator { get; set; }
+        /// <summary>Raised before the box collapses or expands; cancelling keeps its state.</summary>
+        public event System.ComponentModel.CancelEventHandler ExpandedStateChanging;
+        public event System.EventHandler ExpandedStateChanged;
 
         /// <summary>
         /// The size the box takes when expanded; set while expanded, it resizes the box at once.
@@ -47,15 +54,22 @@ namespace Infragistics.Win.Misc
             {
                 if (expanded == value)
                     return;
+                var changing = new System.ComponentModel.CancelEventArgs();
+                ExpandedStateChanging?.Invoke(this, changing);
+                if (changing.Cancel)
+                    return;
                 if (expanded)
                     expandedSize = Size;
                 expanded = value;
                 foreach (Control child in Controls)
                     child.Visible = value;
                 Size = value ? expandedSize : new Size(Width, Font.Height + 8);
+                ExpandedStateChanged?.Invoke(this, System.EventArgs.Empty);
             }
         }
     }
+
+    public enum GroupBoxExpansionIndicator { Default, None, Near, Far, Expanded }
 
     /// <summary>The content panel of an expandable group box.</summary>
     public class UltraExpandableGroupBoxPanel : Panel

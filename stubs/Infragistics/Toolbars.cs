@@ -90,6 +90,35 @@ namespace Infragistics.Win.UltraWinToolbars
     public class StateButtonTool : ButtonTool
     {
         public StateButtonTool(string key) : base(key) { }
+        public StateButtonTool(string key, string optionSetKey) : base(key) { OptionSetKey = optionSetKey; }
+        /// <summary>The option set the button belongs to; checking it unchecks the others of that set.</summary>
+        public string OptionSetKey { get; set; }
+        public override bool Checked
+        {
+            get { return base.Checked; }
+            set
+            {
+                base.Checked = value;
+                if (value && !string.IsNullOrEmpty(OptionSetKey) && Manager != null)
+                    foreach (var t in Manager.Tools)
+                        if (t != this && t is StateButtonTool other && other.OptionSetKey == OptionSetKey) other.Checked = false;
+                Manager?.RequestRefresh();
+            }
+        }
+    }
+
+    /// <summary>A group of state buttons of which one at most is checked.</summary>
+    public class OptionSet
+    {
+        public OptionSet(string key) { Key = key; }
+        public string Key { get; }
+        public bool AllowAllUp { get; set; } = true;
+    }
+
+    /// <summary>A text field on a toolbar; here shown as its caption.</summary>
+    public class TextBoxTool : LabelTool
+    {
+        public TextBoxTool(string key) : base(key) { }
     }
 
     public class LabelTool : ToolBase
@@ -229,6 +258,9 @@ namespace Infragistics.Win.UltraWinToolbars
         public bool IsMainMenuBar { get; set; }
         public bool Visible { get { return visible; } set { visible = value; Manager?.RequestRefresh(); } }
         public ToolsCollection Tools { get; }
+        public ToolsCollection NonInheritedTools { get { return Tools; } }
+        public DockedPosition DockedPosition { get; set; }
+        public ToolbarSettings Settings { get; } = new ToolbarSettings();
     }
 
     public class ToolbarsCollection : List<UltraToolbar>
@@ -242,6 +274,12 @@ namespace Infragistics.Win.UltraWinToolbars
     public class ToolbarSettings
     {
         public DefaultableBoolean AllowCustomize { get; set; }
+        public DefaultableBoolean AllowDockBottom { get; set; }
+        public DefaultableBoolean AllowDockLeft { get; set; }
+        public DefaultableBoolean AllowDockRight { get; set; }
+        public DefaultableBoolean AllowDockTop { get; set; }
+        public DefaultableBoolean AllowFloating { get; set; }
+        public DefaultableBoolean AllowHiding { get; set; }
     }
 
     public class ToolClickEventArgs : EventArgs
@@ -281,6 +319,14 @@ namespace Infragistics.Win.UltraWinToolbars
         public int ShowFullMenusDelay { get; set; }
         public int DesignerFlags { get; set; }
         public bool IsGlassSupported { get; set; }
+        public Appearance Appearance { get; set; } = new Appearance();
+        public Size ImageSizeSmall { get; set; }
+        public Size ImageSizeLarge { get; set; }
+        public bool LockToolbars { get; set; }
+        public bool MdiMergeable { get; set; }
+        public DefaultableBoolean UseOsThemes { get; set; }
+        public DefaultableBoolean UseFlatMode { get; set; }
+        public List<OptionSet> OptionSets { get; } = new List<OptionSet>();
         private bool visible = true;
         public bool Visible { get { return visible; } set { visible = value; RequestRefresh(); } }
         public event ToolClickEventHandler ToolClick;

@@ -91,6 +91,7 @@ namespace Infragistics.Win.UltraWinTree
         public UltraTreeNode this[string key] { get { foreach (UltraTreeNode n in inner) if (n.Key == key) return n; return null; } }
         public UltraTreeNode Add(string key, string text) { var n = new UltraTreeNode(key, text); inner.Add(n); return n; }
         public UltraTreeNode Add(string text) { return Add(null, text); }
+        public bool Exists(string key) { return this[key] != null; }
         public int Add(UltraTreeNode node) { inner.Add(node); return inner.Count - 1; }
         public void AddRange(UltraTreeNode[] nodes) { inner.AddRange(nodes); }
         public void Insert(int index, UltraTreeNode node) { inner.Insert(index, node); }
@@ -137,6 +138,8 @@ namespace Infragistics.Win.UltraWinTree
     /// <summary>A tree view. Node images are those of the node's appearances, else the tree's.</summary>
     public class UltraTree : TreeView, System.ComponentModel.ISupportInitialize
     {
+        /// <summary>The tree's elements for hit tests: a node's expansion indicator or its client area.</summary>
+        public Infragistics.Win.UIElement UIElement { get { return new TreeUIElement(this); } }
         private TreeNodesCollection nodes;
         private readonly Override treeOverride = new Override();
         private readonly SelectedNodesCollection selected = new SelectedNodesCollection();
@@ -248,5 +251,31 @@ namespace Infragistics.Win.UltraWinTree
             }
             return key;
         }
+    }
+
+    /// <summary>The whole tree; ElementFromPoint tells the expansion indicator from the node's client area.</summary>
+    internal class TreeUIElement : Infragistics.Win.UIElement
+    {
+        private readonly TreeView tree;
+        internal TreeUIElement(TreeView tree) : base(null) { this.tree = tree; }
+        public override Infragistics.Win.UIElement ElementFromPoint(Point point)
+        {
+            TreeViewHitTestInfo hit = tree.HitTest(point);
+            if (hit.Node == null) return this;
+            if (hit.Location == TreeViewHitTestLocations.PlusMinus) return new ExpansionIndicatorUIElement(this);
+            if ((hit.Location & (TreeViewHitTestLocations.Label | TreeViewHitTestLocations.Image | TreeViewHitTestLocations.StateImage)) != 0)
+                return new NodeClientAreaUIElement(this);
+            return this;
+        }
+    }
+
+    public class ExpansionIndicatorUIElement : Infragistics.Win.UIElement
+    {
+        public ExpansionIndicatorUIElement(Infragistics.Win.UIElement parent) : base(parent) { }
+    }
+
+    public class NodeClientAreaUIElement : Infragistics.Win.UIElement
+    {
+        public NodeClientAreaUIElement(Infragistics.Win.UIElement parent) : base(parent) { }
     }
 }

@@ -25,6 +25,8 @@ namespace Infragistics.Win
         public string ForceApplyResources { get; set; }
         public Color BackColor { get; set; } = Color.Empty;
         public Color BackColor2 { get; set; } = Color.Empty;
+        public Color BackColorDisabled { get; set; } = Color.Empty;
+        public Color BackColorDisabled2 { get; set; } = Color.Empty;
         public Color ForeColor { get; set; } = Color.Empty;
         public Color BorderColor { get; set; } = Color.Empty;
         public object Image { get; set; }
@@ -60,6 +62,26 @@ namespace Infragistics.Win
         public DefaultableBoolean Italic { get; set; }
         public string Name { get; set; }
         public float SizeInPoints { get; set; }
+        /// <summary>Bold as text ("True", "False" or "Default"), as designer resources give it.</summary>
+        public string BoldAsString
+        {
+            get { return Bold.ToString(); }
+            set { DefaultableBoolean b; Bold = Enum.TryParse(value, true, out b) ? b : DefaultableBoolean.Default; }
+        }
+    }
+
+    /// <summary>A part of a control for hit tests; GetAncestor walks up to the first element of a type.</summary>
+    public class UIElement
+    {
+        public UIElement(UIElement parent) { Parent = parent; }
+        public UIElement Parent { get; }
+        public virtual UIElement ElementFromPoint(Point point) { return this; }
+        public UIElement GetAncestor(Type type)
+        {
+            for (UIElement e = this; e != null; e = e.Parent)
+                if (type.IsInstanceOfType(e)) return e;
+            return null;
+        }
     }
 
     public class AppearancesCollection : List<Appearance> { }

@@ -13,6 +13,9 @@ namespace Brivelin.CyGUI.Controls
         NormalMaps,
         Graphics2D,
         Patterns,
-        AECElements
+        AECElements,
+        Scripts,
+        Graphics3D,
+        Symbols2D
     }
 }

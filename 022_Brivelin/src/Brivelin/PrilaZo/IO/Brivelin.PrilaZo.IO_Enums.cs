@@ -30,7 +30,9 @@ namespace Brivelin.PrilaZo.IO
     Custom,
     Mesh,
     Part,
-    Symbol
+    Symbol,
+    Script,
+    Language
   }
 
   /// <summary>
