@@ -38,8 +38,9 @@ namespace Brivelin.CyCatalog
 			// Wraps the resource image in a new Bitmap, so the caller owns and may dispose the
 			// result. A missing name makes GetObject return null, and the Bitmap constructor then
 			// throws.
-			Bitmap black = new Bitmap((Image)resourceBitmapManager.GetObject(name));
-			return black;
+			// The bitmap resources are not in the sources: without them a blank placeholder comes back.
+			try { return new Bitmap((Image)resourceBitmapManager.GetObject(name)); }
+			catch (MissingManifestResourceException) { return new Bitmap(16, 16); }
 		}
 
 		/// <summary>
@@ -51,7 +52,9 @@ namespace Brivelin.CyCatalog
 		{
 			// Returns null when no resource has this name for the current UI culture or its
 			// fallbacks.
-			return resourceManager.GetString(name);
+			// The string resources are not in the sources: without them the name comes back.
+			try { return resourceManager.GetString(name); }
+			catch (MissingManifestResourceException) { return name; }
 		}
 
 		/// <summary>
