@@ -584,7 +584,7 @@ namespace Brivelin.CyAEC
             {
             // Failures here are only logged and not rethrown. A partly applied tree update can
             // therefore be left behind, while the document operation itself continues.
-            Brivelin.PrilaZo.Logging.Log(null, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Low);
+            Brivelin.PrilaZo.Logging.Log(null, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Information);
             }
           }
 
@@ -728,7 +728,7 @@ namespace Brivelin.CyAEC
             }
           catch (Exception ex)
             {
-            Brivelin.PrilaZo.Logging.Log(null, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Low);
+            Brivelin.PrilaZo.Logging.Log(null, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Information);
             }
           }
 

@@ -15,6 +15,7 @@ using Brivelin.CyAEC.Materials;
 using Brivelin.CyMath.Collections;
 using Brivelin.CySolid.Collections;
 using Brivelin.CyAEC.Elements.Stair.StairMath;
+using ResourceHelper = Brivelin.CyAEC.ResourceHelper;
 
 namespace A
 {

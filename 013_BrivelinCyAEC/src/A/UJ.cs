@@ -13,6 +13,7 @@ using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.CyNcStruct.Solids;
 using Brivelin.CySolid.Collections;
 using Brivelin.PrilaZo;
+using ResourceHelper = Brivelin.CyAEC.ResourceHelper;
 
 namespace A
 {

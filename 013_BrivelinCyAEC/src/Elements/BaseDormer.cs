@@ -313,7 +313,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			catch (Exception e)
 			{
-				Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION);
+				Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
 			}
 			finally
 			{
@@ -507,7 +507,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			catch (Exception e)
 			{
-				Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION);
+				Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
 				ParentSection = null;
 			}
 		}
@@ -661,7 +661,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			catch (Exception ex)
 			{
-				Logging.Log(this, ex.StackTrace, LoggingType.EXCEPTION);
+				Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
 				ret = false;
 			}
 
@@ -721,7 +721,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			catch (Exception e)
 			{
-				Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION);
+				Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
 				return 0.0;
 			}
 		}
@@ -840,7 +840,7 @@ namespace Brivelin.CyAEC.Elements
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION);
+                Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
                 return null;
             }
         }
@@ -878,7 +878,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			catch (Exception e)
 			{
-				Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION);
+				Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
 				return null;
 			}
 		}
@@ -917,7 +917,7 @@ namespace Brivelin.CyAEC.Elements
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION);
+                Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
             }
         }
 
@@ -1045,7 +1045,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			catch (Exception e)
 			{
-				Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION);
+				Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
 				return false;
 			}
 		}
@@ -1060,7 +1060,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			catch (Exception e)
 			{
-				Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION);
+				Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
 				return false;
 			}
 		}
@@ -1101,7 +1101,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			catch (Exception e)
 			{
-				Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION);
+				Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
 				return null;
 			}					
 		}
@@ -1225,7 +1225,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			catch (Exception e)
 			{
-				Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION);
+				Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
 				return null;
 			}
 		}
@@ -1240,7 +1240,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			catch (Exception e)
 			{
-				Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION);
+				Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
 				return null;
 			}
 		}
@@ -1269,7 +1269,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			catch (Exception e)
 			{
-				Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION);
+				Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
 				return null;
 			}
 		}
@@ -1317,7 +1317,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			catch (Exception e)
 			{
-				Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION);
+				Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
 			}
 		}
 
@@ -1388,7 +1388,7 @@ namespace Brivelin.CyAEC.Elements
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION);
+                Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
                 return null;
             }
         }

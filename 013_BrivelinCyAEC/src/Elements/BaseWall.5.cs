@@ -696,7 +696,7 @@ namespace Brivelin.CyAEC.Elements
                         }
                         catch (Exception ex)
                         {
-                            Logging.Log(null, "BWall_ClipCeiling", ex.Message, LoggingType.Exception);
+                            Logging.Log(null, "BWall_ClipCeiling", ex.Message, LoggingType.ExceptionCaught);
                         }
                     }
                 }
@@ -724,7 +724,7 @@ namespace Brivelin.CyAEC.Elements
                             }
                             catch (Exception ex)
                             {
-                                Logging.Log(null, "BWall_ClipCeiling", ex.Message, LoggingType.Exception);
+                                Logging.Log(null, "BWall_ClipCeiling", ex.Message, LoggingType.ExceptionCaught);
                             }
                         }
                     }

@@ -554,7 +554,7 @@ namespace Brivelin.CyAEC.Elements
 			{
 				// Any failure is logged and reported as false instead of being thrown to the
 				// caller.
-				Logging.Log(null, ex.StackTrace, LoggingType.Exception);
+				Logging.Log(null, ex.StackTrace, LoggingType.ExceptionCaught);
 				return false;
 			}
 		}

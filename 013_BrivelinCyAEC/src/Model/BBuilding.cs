@@ -362,7 +362,7 @@ namespace Brivelin.CyAEC.Model
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.Exception);
+                Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
                 return null;
             }
             return finalSolid;

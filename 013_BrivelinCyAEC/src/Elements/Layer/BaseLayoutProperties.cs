@@ -20,6 +20,7 @@ namespace Brivelin.CyAEC.Elements.Layer
 	using Brivelin.CyAEC.Collections;
 	using Brivelin.CyAEC.Materials;
 	using Brivelin.CyAEC.Elements.Wall;
+	using ResourceHelper = Brivelin.CyAEC.ResourceHelper;
 
 	/// <summary>
 	/// Layer build-up of an element: an ordered list of layers plus a parallel Materials list,

@@ -545,7 +545,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 				}
 				catch (Exception ex) {
 					// Unexpected clipping error indicates invalid graph result.
-					Logging.Log(this, A.PP.L(72997), ex, LoggingType.Exception);
+					Logging.Log(this, A.PP.L(72997), ex, LoggingType.ExceptionCaught);
 					isFallBackNecessary = true;
 				}
 

@@ -142,7 +142,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
             }
             catch (System.Exception e)
             {
-                Logging.Log(this, Properties.Resources.IDS_ERROR_LOADING_OPENCONSTRUCTION, e.ToString(), LoggingType.ERROR);
+                Logging.Log(this, Properties.Resources.IDS_ERROR_LOADING_OPENCONSTRUCTION, e.ToString(), LoggingType.Error);
 
                 if (file != null)
                 {
@@ -180,12 +180,12 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
             }
             catch (System.Runtime.Serialization.SerializationException e)
             {
-                Logging.Log(this, Properties.Resources.IDS_ERROR_LOAD_FAILED, e.ToString(), LoggingType.ERROR);
+                Logging.Log(this, Properties.Resources.IDS_ERROR_LOAD_FAILED, e.ToString(), LoggingType.Error);
                 return null;
             }
             catch (System.Exception e)
             {
-                Logging.Log(this, Properties.Resources.IDS_ERROR_LOAD_FAILED, e.ToString(), LoggingType.ERROR);
+                Logging.Log(this, Properties.Resources.IDS_ERROR_LOAD_FAILED, e.ToString(), LoggingType.Error);
                 return null;
             }
             finally

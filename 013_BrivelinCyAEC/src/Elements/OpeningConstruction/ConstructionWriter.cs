@@ -101,7 +101,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
                 }
                 catch (System.Exception e)
                 {
-                    Logging.Log(this, Properties.Resources.IDS_ERR_PREVIEW_EXP, e.ToString(), LoggingType.ERROR);
+                    Logging.Log(this, Properties.Resources.IDS_ERR_PREVIEW_EXP, e.ToString(), LoggingType.Error);
                 }
             }
 
@@ -155,7 +155,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
             }
             catch (System.Exception e)
             {
-                Logging.Log(this, Properties.Resources.IDS_ERR_PREVIEW_EXP, e.ToString(), LoggingType.ERROR);
+                Logging.Log(this, Properties.Resources.IDS_ERR_PREVIEW_EXP, e.ToString(), LoggingType.Error);
                 return false;
             }
         }
@@ -198,7 +198,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
             }
             catch (System.Exception e)
             {
-                Logging.Log(this, Properties.Resources.IDS_ERROR_SERIALIZATION_FAILED, e.ToString(), LoggingType.ERROR);
+                Logging.Log(this, Properties.Resources.IDS_ERROR_SERIALIZATION_FAILED, e.ToString(), LoggingType.Error);
                 if (pChnk != null)
                 {
                     pChnk.Close();

@@ -145,7 +145,7 @@ namespace Brivelin.CyAEC.Elements.Openings
                 }
                 catch (SerializationException ex)
                 {
-                    Logging.Log(this, "CD002028", ex.Message, LoggingType.Development);
+                    Logging.Log(this, "CD002028", ex.Message, LoggingType.Debug);
 
                     if (offset == null)
                     {

@@ -88,7 +88,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 			}
 			catch (Exception ex)
 			{
-				Logging.Log(refEdge, ex.StackTrace, LoggingType.Exception);
+				Logging.Log(refEdge, ex.StackTrace, LoggingType.ExceptionCaught);
 			}
 			return false;
 		}
@@ -133,7 +133,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 			}
 			catch (Exception ex)
 			{
-				Logging.Log(n, ex.StackTrace, LoggingType.Exception);
+				Logging.Log(n, ex.StackTrace, LoggingType.ExceptionCaught);
 			}
 			return null;
 		}
@@ -160,7 +160,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 			}
 			catch (Exception ex)
 			{
-				Logging.Log(n, ex.StackTrace, LoggingType.Exception);
+				Logging.Log(n, ex.StackTrace, LoggingType.ExceptionCaught);
 			}
 			return false;
 		}
@@ -625,7 +625,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 			}
 			catch (Exception ex)
 			{
-				Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+				Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
 			}
 			return null;
 		}

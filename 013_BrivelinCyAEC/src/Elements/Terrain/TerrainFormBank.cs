@@ -27,6 +27,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 	using Brivelin.CyMath.Geo2D;
 	using Brivelin.CyMath.Geo3D;
 	using Brivelin.CyMath.Collections;
+	using ResourceHelper = Brivelin.CyAEC.ResourceHelper;
 	
 	// CyAEC...
     using static Brivelin.CyAEC.Model.BTerrain;

@@ -24,6 +24,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 	using Brivelin.PrilaZo.Collections;
 	using Brivelin.PrilaZo.Configuration;
 	using Brivelin.PrilaZo.Serialization;
+	using ResourceHelper = Brivelin.CyAEC.ResourceHelper;
 
 	using static Brivelin.CyAEC.Model.BTerrain;
 

@@ -39,7 +39,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
       if (log)
         // Log operation
-        Brivelin.PrilaZo.Logging.Log(null, Message, LoggingType.Exception);
+        Brivelin.PrilaZo.Logging.Log(null, Message, LoggingType.ExceptionCaught);
     }
     #endregion
   }

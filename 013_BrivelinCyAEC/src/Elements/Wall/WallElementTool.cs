@@ -284,7 +284,7 @@ namespace Brivelin.CyAEC.Elements.Wall {
           return;
         } catch (Exception ex) {
           // A load error is logged and the tool keeps working without the arrow.
-          Logging.Log(this, AECRes._1_cursor_object_could_not_be_set_, ex.Message, LoggingType.Fail);
+          Logging.Log(this, AECRes._1_cursor_object_could_not_be_set_, ex.Message, LoggingType.Error);
         }
       }
       this.arrowObject = null;

@@ -177,7 +177,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             if (!(p1 is WallFacePoly) || !(p2 is WallFacePoly))
             {
                 Logging.Log(this, A.PP.L(45584),
-                    A.PP.L(45599), LoggingType.Failure);
+                    A.PP.L(45599), LoggingType.Error);
 
                 throw new System.ArgumentException(A.PP.L(45599));
             } // End if...

@@ -329,7 +329,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             catch (Exception exc)
             {
                 // Only the stack trace is logged, not the exception message.
-                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
                 return false;
             }
         }
@@ -489,7 +489,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             }
             catch (Exception exc)
             {
-                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
                 return false;
             }
 
@@ -543,7 +543,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             }
             catch (Exception exc)
             {
-                Brivelin.PrilaZo.Logging.Log(null, exc.StackTrace, Brivelin.PrilaZo.LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(null, exc.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
                 return null;
             }
         }
@@ -556,7 +556,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             }
             catch (Exception exc)
             {
-                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
                 return false;
             }
         }
@@ -596,7 +596,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             }
             catch (Exception exc)
             {
-                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
                 return false;
             }
         }
@@ -640,7 +640,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             }
             catch (Exception exc)
             {
-                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
                 return false;
             }
         }
@@ -666,7 +666,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             }
             catch (Exception exc)
             {
-                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
                 return em;
             }
         }
@@ -707,7 +707,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             }
             catch (Exception exc)
             {
-                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
                 return false;
             }
         }
@@ -746,7 +746,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             }
             catch (Exception exc)
             {
-                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
                 return false;
             }
         }
@@ -798,7 +798,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             }
             catch (Exception exc)
             {
-                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
                 return false;
             }
         }

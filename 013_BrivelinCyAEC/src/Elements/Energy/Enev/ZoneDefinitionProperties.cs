@@ -131,7 +131,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return false;
             }
         }
@@ -296,7 +296,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return false;
             }
         }
@@ -391,7 +391,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return false;
             }
         }
@@ -421,7 +421,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }
         }
 
@@ -445,7 +445,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return null;
             }
         }

@@ -113,7 +113,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.e);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return null;
             }
         }
@@ -150,7 +150,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.e);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return false;
             }
         }
