@@ -1,0 +1,17 @@
+using System;
+
+namespace Brivelin.CyMath
+{
+    /// <summary>
+    /// Plain numeric constants: pi and its half, degrees to radians, millimetres to metres.
+    /// </summary>
+    public static class Constants
+    {
+        public const double kPi = Math.PI;
+        public const double kPi_Half = Math.PI / 2;
+        public const double PI = Math.PI;
+        public const double PI_HALF = Math.PI / 2;
+        public const double DEG2RAD = Math.PI / 180;
+        public const double MM2M = 0.001;
+    }
+}
