@@ -282,7 +282,7 @@ namespace Brivelin.CyAEC
                                 // cast.
                                 foreach (BaseObject obj in deletedObjectsFromUndo)
                                 {
-                                    story.AddRoomFromUndoBuffer(obj as BRoom, foil, UndoMode.Default);
+                                    story.AddRoomFromUndoBuffer(obj as BRoom, foil, UndoMode.CreateItem);
                                 }
                             }
                         }

@@ -400,7 +400,7 @@ namespace Brivelin.CyAEC.Elements
             // Visual removal only. The element stays in the document, and when recording, it is
             // added to an undo entry only if one is already open.
             Document.ViewManRemove(this, false);
-            if (undoMode == UndoMode.Record)
+            if (undoMode == UndoMode.CreateItem)
             {
                 if (Document.DocUndoManager.CurrentEntry != null)
                 {
@@ -574,7 +574,7 @@ namespace Brivelin.CyAEC.Elements
 							{
 								// Undo is forbidden here because the triggering removal or change
 								// already records its own entry.
-								RemoveTreeFromDocument(new TreeArgs(UndoMode.Forbidden, false, false, false));
+								RemoveTreeFromDocument(new TreeArgs(UndoMode.None, false, false, false));
 							}
 						}
 						return;
@@ -585,7 +585,7 @@ namespace Brivelin.CyAEC.Elements
 							{
 								if (Foil != null)
 								{
-									InsertTreeToDocument(new TreeArgs(UndoMode.Forbidden, false, false, false), Foil, true);
+									InsertTreeToDocument(new TreeArgs(UndoMode.None, false, false, false), Foil, true);
 								}
 							}
 							else
@@ -596,7 +596,7 @@ namespace Brivelin.CyAEC.Elements
                                 if (parentElement != null)
 								{
 									parentElement.InitDelegates(TreeMutationReason.Inserted, true);
-									parentElement.InsertBough(this, UndoMode.Forbidden);
+									parentElement.InsertBough(this, UndoMode.None);
 								}
 							}
 						}
@@ -610,7 +610,7 @@ namespace Brivelin.CyAEC.Elements
 							{
 								if (Foil != null)
 								{
-									InsertTreeToDocument(new TreeArgs(UndoMode.Forbidden, false, false, false), Foil, true);
+									InsertTreeToDocument(new TreeArgs(UndoMode.None, false, false, false), Foil, true);
 								}
 							}
 						}
@@ -760,7 +760,7 @@ namespace Brivelin.CyAEC.Elements
                             baseObjectParent.DetachReferenceTo(this);
 							if (Foil != null)
 							{
-								Document.Remove(this, UndoMode.Forbidden);
+								Document.Remove(this, UndoMode.None);
 							}
                         }
                         break;
@@ -774,7 +774,7 @@ namespace Brivelin.CyAEC.Elements
                         }
                         if (Foil == null) // no foil now -> take the foil of the parent
                         {
-							Document.Insert(this, parent.Foil, UndoMode.Forbidden);
+							Document.Insert(this, parent.Foil, UndoMode.None);
                         }
                         AECElement element = parent as AECElement;
                         if (element != null)
@@ -900,7 +900,7 @@ namespace Brivelin.CyAEC.Elements
 								if (IsTreeElement)
 								{
 									InitDelegates(TreeMutationReason.Inserted, true);
-									InsertBough((AECElement)eventArgs.Sender, UndoMode.Forbidden);
+									InsertBough((AECElement)eventArgs.Sender, UndoMode.None);
 								}
 								else
 								{
@@ -915,7 +915,7 @@ namespace Brivelin.CyAEC.Elements
 							case BaseObjectEventDescription.Removed:
 								if (IsTreeElement)
 								{
-									RemoveBough((AECElement)eventArgs.Sender, UndoMode.Forbidden);
+									RemoveBough((AECElement)eventArgs.Sender, UndoMode.None);
 								}
 								else
 								{
@@ -938,7 +938,7 @@ namespace Brivelin.CyAEC.Elements
 									{
 										senderChild.InitDelegates(TreeMutationReason.ExChanged);
 										// remove the tree of the exchanged element and rebuild it afterwards
-										senderChild.Tree.RemoveTreeFromDocument(new TreeArgs(UndoMode.Forbidden, false, true, false));
+										senderChild.Tree.RemoveTreeFromDocument(new TreeArgs(UndoMode.None, false, true, false));
 
 										ExChangeReference(senderChild, elem);
 										elem.InitDelegates(TreeMutationReason.ExChanged);
@@ -1303,7 +1303,7 @@ namespace Brivelin.CyAEC.Elements
 				// whole tree is captured.
 				if (treeDelegates.delegateAddUndoEntry != null)
 				{
-					Tree.AddUndoEntry(UndoMode.Record, UndoManager.UndoType.Modify);
+					Tree.AddUndoEntry(UndoMode.CreateItem, UndoManager.UndoType.Modify);
 				}
 				else
 				{
@@ -1338,11 +1338,11 @@ namespace Brivelin.CyAEC.Elements
 								if (this == rootElement)
 								{
 									object updateData = GetUpdateData(TreeMutationReason.Changed);
-									UpdateTree (UndoMode.Forbidden, updateData, false, true, false);
+									UpdateTree (UndoMode.None, updateData, false, true, false);
 								}
 								else
 								{
-									UpdateBough(this, UndoMode.Forbidden);
+									UpdateBough(this, UndoMode.None);
 								}
 							}
 						}
@@ -2059,7 +2059,7 @@ namespace Brivelin.CyAEC.Elements
 
 		public virtual void AddUndoEntry(UndoMode undoMode, UndoManager.UndoType undoType)
 		{
-            if (undoMode == UndoMode.Record)
+            if (undoMode == UndoMode.CreateItem)
 			{
 				// An undo entry is only opened when none is current. Inside an open entry nothing
 				// is recorded here, and the entry is expected to cover this element.
@@ -2155,7 +2155,7 @@ namespace Brivelin.CyAEC.Elements
 			// own element uses the given options.
 			foreach (AECElement element in children)
 			{
-				element.RemoveElementTree(UndoMode.Forbidden, true, true, false);
+				element.RemoveElementTree(UndoMode.None, true, true, false);
 			}
 			if (dealThis)
 			{
@@ -2240,7 +2240,7 @@ namespace Brivelin.CyAEC.Elements
 			// events.
 			foreach (AECElement element in children)
 			{
-				element.InsertElementTree(UndoMode.Forbidden, insertFoil, true, true, false, false);
+				element.InsertElementTree(UndoMode.None, insertFoil, true, true, false, false);
 			}
 			if ((dealThis) && (insertFoil != null))
 			{
@@ -2318,7 +2318,7 @@ namespace Brivelin.CyAEC.Elements
 				bool selected = IsSelected;
 				treeElement.Tree.RemoveTreeFromDocument(TreeArgs.defaultTreeArgs);
 				object updateData = treeElement.Tree.GetUpdateData(TreeMutationReason.Changed);
-				treeElement.Tree.UpdateTree(UndoMode.Forbidden, updateData, true, false, false);
+				treeElement.Tree.UpdateTree(UndoMode.None, updateData, true, false, false);
 				treeElement.Tree.InsertTreeToDocument(TreeArgs.defaultTreeArgs, treeFoil);
 				if (selected)
 				{

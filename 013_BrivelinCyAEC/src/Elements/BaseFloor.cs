@@ -465,7 +465,7 @@ namespace Brivelin.CyAEC.Elements
 				// When the linked room is removed, this floor is removed too, with no undo entry.
 				if(eventArgs.Description == BaseObjectEventDescription.Removed)
 				{
-					this.Document.Remove(this,CyCore.Document.UndoMode.DontEnter);
+					this.Document.Remove(this,CyCore.Document.UndoMode.None);
 					return;
 				}
 			}

@@ -255,7 +255,7 @@ namespace Brivelin.CyAEC.Elements
                 if (eventArgs.Description == BaseObjectEventDescription.Deleted) {
                     // A deleted room removes the cladding with NoUndo, and no openings are checked
                     // after that.
-                    Document.Remove(this, Document.UndoMode.NoUndo);
+                    Document.Remove(this, Document.UndoMode.None);
                     return;
                 }
             }

@@ -404,7 +404,7 @@ namespace Brivelin.CyAEC.Elements
 						new BStairText(Document, this, viewMap.View, textProps);
 					newText.Move(textPos, false);
 					// Insert to document model.
-					Document.Insert(newText, Foil, Document.UndoMode.Normal);
+					Document.Insert(newText, Foil, Document.UndoMode.CreateItem);
 				}
 			}
 			catch (System.Exception ex)
@@ -639,7 +639,7 @@ namespace Brivelin.CyAEC.Elements
 			{
 				// Remove aperture from document model.
 				case BaseObjectEventDescription.ObjectRemoved:
-					Document.Remove(aperture, Document.UndoMode.Internal);
+					Document.Remove(aperture, Document.UndoMode.None);
 					break;
 				// Remove aperture from document model.
 				case BaseObjectEventDescription.ObjectCloned:
@@ -655,7 +655,7 @@ namespace Brivelin.CyAEC.Elements
 									// Removes the aperture belonging to the stair that was cloned
 									// from, so it is not carried over. A fresh aperture is created
 									// after the rebuild below.
-									Document.Remove(data.Aperture, Document.UndoMode.Internal, true, true);
+									Document.Remove(data.Aperture, Document.UndoMode.None, true, true);
 								}
 							}
 						}
@@ -1029,7 +1029,7 @@ namespace Brivelin.CyAEC.Elements
 			if (aperture != null)
 			{
 				// Don't fire an event because we're called inside an event handler!
-				Document.Remove(aperture, Document.UndoMode.Internal, false, false);
+				Document.Remove(aperture, Document.UndoMode.None, false, false);
 				if (aperture != null)
 				{
 					aperture.ClearSolidGeometry();
@@ -1116,7 +1116,7 @@ namespace Brivelin.CyAEC.Elements
 			// Insert aperture in ceiling.
 			int apertureIndex = ceiling.AddOpening(aperture);
 			
-			Document.Insert(aperture, Foil, Document.UndoMode.Internal);
+			Document.Insert(aperture, Foil, Document.UndoMode.None);
 			(aperture as BaseHole).AddOpeningToFloorAbove();
 			updateAperture = true;
 		}
@@ -1362,7 +1362,7 @@ namespace Brivelin.CyAEC.Elements
 				// Check undefined state.
 				if (aperture != null)
 				{
-					Document.Remove(aperture, Document.UndoMode.Internal, false, true);
+					Document.Remove(aperture, Document.UndoMode.None, false, true);
 					DeleteAperture();
 				}
 				return;

@@ -253,7 +253,7 @@ namespace Brivelin.CyAEC.Elements{ using A = Brivelin.CyAEC;
          {
             // When the user deletes the room, its solid is removed too, as an undoable step.
             if (eventArgs.Description == C.BaseObjectEventDescription.UserActionDeleted)
-               this.Document.Remove(this, C.Document.UndoMode.UndoAndRedoable);
+               this.Document.Remove(this, C.Document.UndoMode.CreateItem);
          }
       }
       #endregion

@@ -26,7 +26,7 @@ namespace Brivelin.CyAEC.Elements
       /// <summary>
       /// Creates a default TreeArg
       /// </summary>
-      public static readonly TreeArgs defaultTreeArgs = new TreeArgs(C.Document.UndoMode.UndoAndRedoable,false,true, false);
+      public static readonly TreeArgs defaultTreeArgs = new TreeArgs(C.Document.UndoMode.CreateItem,false,true, false);
       
       /// <summary>
       /// All values are set once in the constructor and are read-only afterwards.

@@ -218,7 +218,7 @@ namespace Brivelin.CyAEC.Model
 			}
 
 			// open an undo entry in the document's undomanager
-			if (undoMode == Document.UndoMode.Environment)
+			if (undoMode == Document.UndoMode.None)
 			{
 				bool	ret;
 				ret = Document.DocUndoManager.OpenEntry(UndoManager.UndoType.Model, ResourceHelper.GetString("CyAEC.BEnvironment.RemoveBuildingUndo"));
@@ -240,7 +240,7 @@ namespace Brivelin.CyAEC.Model
 			Document.Remove(building, undoMode);
 
 			// close undo entry
-			if (undoMode == Document.UndoMode.Environment)
+			if (undoMode == Document.UndoMode.None)
 			{
 				Document.DocUndoManager.CloseEntry();
 			}

@@ -1438,7 +1438,7 @@ namespace Brivelin.CyAEC.Model
 			{
 				if (Document.DocUndoManager.CurrentEntry.TheType == UndoManager.UndoType.RebuildUndo) 
 				{
-					undo = Document.UndoMode.FromRebuild;
+					undo = Document.UndoMode.None;
 				}
 			}
 

@@ -351,9 +351,9 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
                     return false;
                 // Undo is off unless asked for, so the parameterless overload's deletion cannot be
                 // undone.
-                Brivelin.CyCore.Document.UndoMode undomode = Brivelin.CyCore.Document.UndoMode.DontCreateUndo;
+                Brivelin.CyCore.Document.UndoMode undomode = Brivelin.CyCore.Document.UndoMode.None;
                 if (undo)
-                    undomode = Document.UndoMode.CreateUndo;
+                    undomode = Document.UndoMode.CreateItem;
 
                 // use BEnvironment.get zone elements
                 BaseObjectCollList zonelist = be.GetObjects(objSeSc, null, typeof(ZoneElement));
@@ -646,7 +646,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
                     case BaseObjectEventDescription.RemovingObject:
                         // When the floor is about to be removed, the zone removes itself as well,
                         // without an undo entry.
-                        Document.Remove(this, Document.UndoMode.DontCreateUndo);
+                        Document.Remove(this, Document.UndoMode.None);
                         break;
                     case BaseObjectEventDescription.None:
                     case BaseObjectEventDescription.MovedObject:
