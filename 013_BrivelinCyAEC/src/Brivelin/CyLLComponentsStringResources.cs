@@ -5,7 +5,7 @@ namespace Brivelin
     /// stand-in: the collections' message keys; the table is in no file, so each member holds its
     /// own name.
     /// </summary>
-    public static class CyLLComponentsStringResources
+    internal static class CyLLComponentsStringResources
     {
         public const string ExMessage_GreaterOrEqualsRequired = "ExMessage_GreaterOrEqualsRequired";
         public const string ExMessage_LessNumberRequired = "ExMessage_LessNumberRequired";

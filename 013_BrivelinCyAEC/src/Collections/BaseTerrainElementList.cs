@@ -2,6 +2,7 @@ using System;
 using System.Runtime.CompilerServices;
 using Brivelin.CyAEC.Elements.Terrain;
 using Brivelin.PrilaZo;
+using Strings = Brivelin.CyAEC.Collections.BaseTerrainElementListStrings;
 using NineRays.Obfuscator;
 
 // ReSharper disable All

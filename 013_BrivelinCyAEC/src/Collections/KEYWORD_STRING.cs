@@ -4,7 +4,7 @@ namespace Brivelin.CyAEC.Collections
     /// <summary>
     /// stand-in: the collections' message keys; the table is in no file, so each member holds its own name.
     /// </summary>
-    public static class KEYWORD_STRING
+    internal static class KEYWORD_STRING
     {
         public const string ARRAY = "ARRAY";
         public const string ARRAYINDEX = "ARRAYINDEX";

@@ -4,7 +4,7 @@ namespace Brivelin.CyAEC.Properties
     /// <summary>
     /// stand-in: the part's resource strings (no resx in the sources); the table is in no file, so each member holds its own name.
     /// </summary>
-    public static class Resources
+    internal static class Resources
     {
         public static string IDS_CONSTRUCTION_REC
         {

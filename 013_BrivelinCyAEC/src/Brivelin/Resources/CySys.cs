@@ -5,7 +5,7 @@ namespace Brivelin.Resources
     /// stand-in: the collections' message keys; the table is in no file, so each member holds its
     /// own name.
     /// </summary>
-    public static class CySys
+    internal static class CySys
     {
         public const string CANNOT_MODIFY_COLLECTION = "CANNOT_MODIFY_COLLECTION";
     }

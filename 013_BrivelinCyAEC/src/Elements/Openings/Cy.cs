@@ -4,7 +4,7 @@ namespace Brivelin.CyAEC.Elements.Openings
     /// <summary>
     /// stand-in: the serialization keys of the sill properties; the table is in no file, so each member holds its own name.
     /// </summary>
-    public static class Cy
+    internal static class Cy
     {
         public const string Angle = "Angle";
         public const string BottomUsesAngle = "BottomUsesAngle";

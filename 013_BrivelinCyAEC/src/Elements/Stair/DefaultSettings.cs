@@ -4,7 +4,7 @@ namespace Brivelin.CyAEC.Elements.Stair
     /// <summary>
     /// stand-in: the default option names of the stair properties; the table is in no file, so each member holds its own name.
     /// </summary>
-    public static class DefaultSettings
+    internal static class DefaultSettings
     {
         public const string LevelChangeable = "LevelChangeable";
         public const string MinDistanceToNextLanding = "MinDistanceToNextLanding";

@@ -1,11 +1,11 @@
-// stand-in: the collections' hidden message names; each member holds its own name.
+// stand-in: the hidden message names of BaseTerrainElementList (its Strings); each member holds its own name.
 namespace Brivelin.CyAEC.Collections
 {
     /// <summary>
     /// stand-in: the message names BaseTerrainElementList reads; the table is in no file, so each
     /// member holds its own name.
     /// </summary>
-    internal static class Strings
+    internal static class BaseTerrainElementListStrings
     {
         internal const string Z2690 = "Z2690";
         internal const string Z6151 = "Z6151";
