@@ -384,24 +384,24 @@ namespace Brivelin.CyAEC.Materials
 			// numTemperatureStrainRatio
 			// 
 			this.numTemperatureStrainRatio.BackColor = System.Drawing.Color.Transparent;
-			this.numTemperatureStrainRatio.LabelVisibility = Brivelin.CyGUI.Controls.LabelVisibility.no;
+			this.numTemperatureStrainRatio.LabelVisibility = Brivelin.CyGUI.Controls.LabelVisibility.Never;
 			this.numTemperatureStrainRatio.LabelWidth = 48;
 			resources.ApplyResources(this.numTemperatureStrainRatio, "xx");
 			this.numTemperatureStrainRatio.MaxValue = 100000D;
 			this.numTemperatureStrainRatio.Name = "xx";
 			this.numTemperatureStrainRatio.Value = 1D;
-			this.numTemperatureStrainRatio.ValueType = Brivelin.CyGUI.Controls.NumericValueType.arbitrary_value;
+			this.numTemperatureStrainRatio.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			// 
 			// numPoissonRatio
 			// 
 			this.numPoissonRatio.BackColor = System.Drawing.Color.Transparent;
-			this.numPoissonRatio.LabelVisibility = Brivelin.CyGUI.Controls.LabelVisibility.no;
+			this.numPoissonRatio.LabelVisibility = Brivelin.CyGUI.Controls.LabelVisibility.Never;
 			this.numPoissonRatio.LabelWidth = 48;
 			resources.ApplyResources(this.numPoissonRatio, "xw");
 			this.numPoissonRatio.MaxValue = 100000D;
 			this.numPoissonRatio.Name = "xw";
 			this.numPoissonRatio.Value = 1D;
-			this.numPoissonRatio.ValueType = Brivelin.CyGUI.Controls.NumericValueType.arbitrary_value;
+			this.numPoissonRatio.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
 			// 
 			// labelMechanical1
 			// 
@@ -459,7 +459,7 @@ namespace Brivelin.CyAEC.Materials
 			this.numShearModulus.MaxValue = 100000D;
 			this.numShearModulus.Name = "xr";
 			this.numShearModulus.Value = 1D;
-			this.numShearModulus.ValueType = Brivelin.CyGUI.Controls.NumericValueType.mechanicalStress;
+			this.numShearModulus.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Stress;
 			// 
 			// numElasticModulus
 			// 
@@ -469,7 +469,7 @@ namespace Brivelin.CyAEC.Materials
 			this.numElasticModulus.MaxValue = 100000D;
 			this.numElasticModulus.Name = "xs";
 			this.numElasticModulus.Value = 1D;
-			this.numElasticModulus.ValueType = Brivelin.CyGUI.Controls.NumericValueType.mechanicalStress;
+			this.numElasticModulus.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Stress;
 			// 
 			// numYieldPoint
 			// 
@@ -479,7 +479,7 @@ namespace Brivelin.CyAEC.Materials
 			this.numYieldPoint.MaxValue = 100000D;
 			this.numYieldPoint.Name = "xt";
 			this.numYieldPoint.Value = 1D;
-			this.numYieldPoint.ValueType = Brivelin.CyGUI.Controls.NumericValueType.mechanicalStress;
+			this.numYieldPoint.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Stress;
 			// 
 			// numTensileStrength
 			// 
@@ -489,7 +489,7 @@ namespace Brivelin.CyAEC.Materials
 			this.numTensileStrength.MaxValue = 100000D;
 			this.numTensileStrength.Name = "xu";
 			this.numTensileStrength.Value = 1D;
-			this.numTensileStrength.ValueType = Brivelin.CyGUI.Controls.NumericValueType.mechanicalStress;
+			this.numTensileStrength.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Stress;
 			// 
 			// numCompressiveStrength
 			// 
@@ -499,12 +499,12 @@ namespace Brivelin.CyAEC.Materials
 			this.numCompressiveStrength.MaxValue = 100000D;
 			this.numCompressiveStrength.Name = "xv";
 			this.numCompressiveStrength.Value = 1D;
-			this.numCompressiveStrength.ValueType = Brivelin.CyGUI.Controls.NumericValueType.mechanicalStress;
+			this.numCompressiveStrength.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Stress;
 			// 
 			// numDiffusionResistanceMax
 			// 
 			this.numDiffusionResistanceMax.BackColor = System.Drawing.Color.Transparent;
-			this.numDiffusionResistanceMax.LabelVisibility = Brivelin.CyGUI.Controls.LabelVisibility.no;
+			this.numDiffusionResistanceMax.LabelVisibility = Brivelin.CyGUI.Controls.LabelVisibility.Never;
 			this.numDiffusionResistanceMax.LabelWidth = 48;
 			resources.ApplyResources(this.numDiffusionResistanceMax, "xp");
 			this.numDiffusionResistanceMax.MaxValue = 100000D;
@@ -514,7 +514,7 @@ namespace Brivelin.CyAEC.Materials
 			// numDiffusionResistanceMin
 			// 
 			this.numDiffusionResistanceMin.BackColor = System.Drawing.Color.Transparent;
-			this.numDiffusionResistanceMin.LabelVisibility = Brivelin.CyGUI.Controls.LabelVisibility.no;
+			this.numDiffusionResistanceMin.LabelVisibility = Brivelin.CyGUI.Controls.LabelVisibility.Never;
 			this.numDiffusionResistanceMin.LabelWidth = 48;
 			resources.ApplyResources(this.numDiffusionResistanceMin, "xo");
 			this.numDiffusionResistanceMin.MaxValue = 100000D;
