@@ -180,24 +180,24 @@ namespace Brivelin.CyAEC
       }
       // Each variable pairs a name with a resource-resolved display text taken from the string
       // table.
-      Variables.Add(new AECTextVariable(StringTable.Get(2138), ResourceHelper.GetString(StringTable.Get(2177))));
-      Variables.Add(new AECTextVariable(StringTable.Get(2230), ResourceHelper.GetString(StringTable.Get(2267))));
-      Variables.Add(new AECTextVariable(StringTable.Get(2318), ResourceHelper.GetString(StringTable.Get(2361))));
-      Variables.Add(new AECTextVariable(StringTable.Get(2418), ResourceHelper.GetString(StringTable.Get(2461))));
-      Variables.Add(new AECTextVariable(StringTable.Get(2518), ResourceHelper.GetString(StringTable.Get(2555))));
-      Variables.Add(new AECTextVariable(StringTable.Get(2606), ResourceHelper.GetString(StringTable.Get(2649))));
-      Variables.Add(new AECTextVariable(StringTable.Get(2706), ResourceHelper.GetString(StringTable.Get(2751))));
-      Variables.Add(new AECTextVariable(StringTable.Get(2810), ResourceHelper.GetString(StringTable.Get(2853))));
-      Variables.Add(new AECTextVariable(StringTable.Get(2910), ResourceHelper.GetString(StringTable.Get(2959))));
-      Variables.Add(new AECTextVariable(StringTable.Get(3022), ResourceHelper.GetString(StringTable.Get(3071))));
-      Variables.Add(new AECTextVariable(StringTable.Get(3134), ResourceHelper.GetString(StringTable.Get(3177))));
-      Variables.Add(new AECTextVariable(StringTable.Get(3234), ResourceHelper.GetString(StringTable.Get(3283))));
-      Variables.Add(new AECTextVariable(StringTable.Get(3346), ResourceHelper.GetString(StringTable.Get(3387))));
-      Variables.Add(new AECTextVariable(StringTable.Get(3442), ResourceHelper.GetString(StringTable.Get(3481))));
-      Variables.Add(new AECTextVariable(StringTable.Get(3534), ResourceHelper.GetString(StringTable.Get(3579))));
-      Variables.Add(new AECTextVariable(StringTable.Get(3638), ResourceHelper.GetString(StringTable.Get(3683))));
-      Variables.Add(new AECTextVariable(StringTable.Get(3742), ResourceHelper.GetString(StringTable.Get(3781))));
-      Variables.Add(new AECTextVariable(StringTable.Get(3834), ResourceHelper.GetString(StringTable.Get(3879))));
+      Variables.Add(new DataVariable(StringTable.Get(2138), ResourceHelper.GetString(StringTable.Get(2177))));
+      Variables.Add(new DataVariable(StringTable.Get(2230), ResourceHelper.GetString(StringTable.Get(2267))));
+      Variables.Add(new DataVariable(StringTable.Get(2318), ResourceHelper.GetString(StringTable.Get(2361))));
+      Variables.Add(new DataVariable(StringTable.Get(2418), ResourceHelper.GetString(StringTable.Get(2461))));
+      Variables.Add(new DataVariable(StringTable.Get(2518), ResourceHelper.GetString(StringTable.Get(2555))));
+      Variables.Add(new DataVariable(StringTable.Get(2606), ResourceHelper.GetString(StringTable.Get(2649))));
+      Variables.Add(new DataVariable(StringTable.Get(2706), ResourceHelper.GetString(StringTable.Get(2751))));
+      Variables.Add(new DataVariable(StringTable.Get(2810), ResourceHelper.GetString(StringTable.Get(2853))));
+      Variables.Add(new DataVariable(StringTable.Get(2910), ResourceHelper.GetString(StringTable.Get(2959))));
+      Variables.Add(new DataVariable(StringTable.Get(3022), ResourceHelper.GetString(StringTable.Get(3071))));
+      Variables.Add(new DataVariable(StringTable.Get(3134), ResourceHelper.GetString(StringTable.Get(3177))));
+      Variables.Add(new DataVariable(StringTable.Get(3234), ResourceHelper.GetString(StringTable.Get(3283))));
+      Variables.Add(new DataVariable(StringTable.Get(3346), ResourceHelper.GetString(StringTable.Get(3387))));
+      Variables.Add(new DataVariable(StringTable.Get(3442), ResourceHelper.GetString(StringTable.Get(3481))));
+      Variables.Add(new DataVariable(StringTable.Get(3534), ResourceHelper.GetString(StringTable.Get(3579))));
+      Variables.Add(new DataVariable(StringTable.Get(3638), ResourceHelper.GetString(StringTable.Get(3683))));
+      Variables.Add(new DataVariable(StringTable.Get(3742), ResourceHelper.GetString(StringTable.Get(3781))));
+      Variables.Add(new DataVariable(StringTable.Get(3834), ResourceHelper.GetString(StringTable.Get(3879))));
     }
 
     #endregion
