@@ -22,42 +22,6 @@ using Brivelin.CyCatalog.Addresses;
 
 namespace Brivelin.CyCatalog
 {
-	#region Delegates
-	//
-	public delegate void CatalogVisibilityEventHandler(object sender, CatalogVisibilityEventArgs e);
-	//
-	#endregion
-
-	#region Enums
-	//
-	public enum ActiveCategory {
-		Catalog,
-		DataBase,
-		Addresses,
-	}
-	//
-	[Flags]
-	public enum CatalogToolbarFlags {
-		None        = 0x00000000,
-		NoAEC       = 0x00000001,
-		NoObjects   = 0x00000002,
-		NoTextures  = 0x00000004,
-		NoMaterials = 0x00000008,
-		NoGraphics2D = 0x00000010,
-		NoProducer  = 0x00000020,
-		NoArchitects= 0x00000040,
-	};
-	//
-	[Flags]
-	public enum SuppressedDialogFlags {
-		None      = 0x00000000,
-		Object    = 0x00000001,
-		Material  = 0x00000002,
-		Textures  = 0x00000004,
-	};
-	//
-	#endregion
-
 	/// <summary>
 	/// Catalog is the control for the library database control.
 	/// </summary>
@@ -130,7 +94,7 @@ namespace Brivelin.CyCatalog
 		#region Producer-Catalog Dataelements
 		//
 		private Brivelin.CyGUI.Controls.CatalogTreeView.CatalogTreeView _catalogTreeViewDataBase;
-		private ProducerDataElements _producerDataElementsDataBase;
+		private AccessProvider _producerDataElementsDataBase;
 		private DatabaseDataElements _knowledgeDataBase;
 		//
 		private ProducerCatalogFilterProduct _databaseFilter;
@@ -413,7 +377,7 @@ namespace Brivelin.CyCatalog
 
 				subDirectories[8] = value;
 
-				if (currentCategory == CatalogCategoryType.AEC)
+				if (currentCategory == CatalogCategoryType.AECElements)
 				{
 					UpdateListView();
 				}
@@ -614,7 +578,7 @@ namespace Brivelin.CyCatalog
 				// fokusiert das AEC-Verzeichnis
 				// 
 				case "fiberAEC":
-					currentCategory = CatalogCategoryType.AEC;
+					currentCategory = CatalogCategoryType.AECElements;
 					UpdateListView();
 					//
 					if (SystemConfig.IsDwmCompositionEnabled) this.Refresh();
@@ -680,12 +644,12 @@ namespace Brivelin.CyCatalog
 					// gives the new view.
 					if (((Infragistics.Win.UltraWinToolbars.StateButtonTool)(this.myToolbarsManager.Tools["fiberProductView"])).Checked)
 					{
-						listView.CatalogView = CatalogViewType.Details;
+						listView.CatalogView = CatalogViewType.SmallItems;
 						_listViewDataBase.View = View.SmallIcon;
 					}
 					else
 					{
-						listView.CatalogView = CatalogViewType.LargeIcon;
+						listView.CatalogView = CatalogViewType.LargeItems;
 						_listViewDataBase.View = View.LargeIcon;
 					}
 					//
@@ -860,7 +824,7 @@ namespace Brivelin.CyCatalog
 			//
 			if ((suppressedDialogFlags & SuppressedDialogFlags.Object) == SuppressedDialogFlags.Object)
 			{
-				if (IOManager.GetTypeOfFile(inArguments.Item.FileName) == CyFileType.Assembly)
+				if (IOManager.GetTypeOfFile(inArguments.Item.FileName) == CyFileType.Object)
 				{
 					return;
 				}
@@ -1108,13 +1072,13 @@ namespace Brivelin.CyCatalog
 					return;
 				}
 
-				if (listTag.NodeType == CatalogTreeNodeType.Modell)
+				if (listTag.NodeType == CatalogTreeNodeType.Information)
 				{
 					onItem12_PreviewModelEvent((CatalogTreeNodeInfo)listTag, selectedNode);
 					return;
 				}
 
-				if (listTag.NodeType == CatalogTreeNodeType.Architect)
+				if (listTag.NodeType == CatalogTreeNodeType.Producer)
 				{
 					onItem12_PreviewArchitectEvent((CatalogTreeNodeProducer)listTag, selectedNode);
 				}
@@ -1176,7 +1140,7 @@ namespace Brivelin.CyCatalog
 				// angeforderten Produkt-Array abfragen
 				// und wiedergabe modellieren
 				//
-				TreeNode foundRootNode = _producerDataElementsDataBase.QueryProductFromDatabase(_databaseFilter, false);
+				TreeNode foundRootNode = _producerDataElementsDataBase.FillTreeView(_databaseFilter, false);
 				// A null result leaves the tree unchanged; an empty result shows a single No
 				// results found node.
 				if (foundRootNode != null)
@@ -1189,7 +1153,7 @@ namespace Brivelin.CyCatalog
 					{
 						// add dummy information
 						CatalogTreeNodeInfo infoString = new CatalogTreeNodeInfo();
-						infoString.NodeType = CatalogTreeNodeType.Modell;
+						infoString.NodeType = CatalogTreeNodeType.Information;
 						infoString.PreviewDescription = ResourceHelper.GetString("No results found.");
 
 						//
@@ -1232,7 +1196,7 @@ namespace Brivelin.CyCatalog
 				//
 				//
 				ArrayList foundRootNodeList
-				= _producerDataElementsDataBase.GetProductsOrProducersFromDatabase(
+				= _producerDataElementsDataBase.GetProducerNodesByFilter(
 				auxFilterFromSearchEvent as ProducerCatalogFilterProducer);
 
 
@@ -1248,7 +1212,7 @@ namespace Brivelin.CyCatalog
 					{
 						// add dummy information
 						CatalogTreeNodeInfo infoString = new CatalogTreeNodeInfo();
-						infoString.NodeType = CatalogTreeNodeType.Modell;
+						infoString.NodeType = CatalogTreeNodeType.Information;
 
 						//
 						infoString.PreviewDescription = ResourceHelper.GetString("No results found.");
@@ -1320,7 +1284,7 @@ namespace Brivelin.CyCatalog
 				// Other types keep the previous category.
 				switch (selectedProduct.ProductType)
 				{
-					case CyFileType.Assembly:
+					case CyFileType.Object:
 						currentCategory = CatalogCategoryType.Objects;
 						break;
 					case CyFileType.Image:
@@ -1524,7 +1488,7 @@ namespace Brivelin.CyCatalog
 					{
 						if (wex.ErrorCode == -2147467259)
 						{
-							Logging.Log(this, "Sichtausgabe", wex.Message, LoggingType.System);
+							Logging.Log(this, "Sichtausgabe", wex.Message, LoggingType.Error);
 						}
 
 						// The message is shown for every Win32Exception; the error code only
@@ -1534,7 +1498,7 @@ namespace Brivelin.CyCatalog
 					catch (System.Exception ex)
 					{
 						DialogResult result = MessageBox.Show(ex.Message);
-						Logging.Log(this, "Sichtausgabe", ex.Message, LoggingType.System);
+						Logging.Log(this, "Sichtausgabe", ex.Message, LoggingType.Error);
 					}
 					#endregion
 				}
@@ -1546,10 +1510,10 @@ namespace Brivelin.CyCatalog
 		{
 			// The producer data is created lazily the first time it is needed.
 			if (_producerDataElementsDataBase == null)
-				_producerDataElementsDataBase = new ProducerDataElements(GlobalConfig.DatabasePath);
+				_producerDataElementsDataBase = new AccessProvider(GlobalConfig.DatabasePath);
 
 			ArrayList productList
-			= _producerDataElementsDataBase.GetNextOrProductsOrModels(inTreeNode, _databaseFilter);
+			= _producerDataElementsDataBase.GetProductNodes(inTreeNode, _databaseFilter);
 			//
 			if (_databaseFilter.Type != CatalogFilterEnum.Textphrase)
 			{
@@ -1563,7 +1527,7 @@ namespace Brivelin.CyCatalog
 					productList.Insert(0, pdinf);
 				}
 				//
-				productList.Insert(0, _producerDataElementsDataBase.CreateUp(((CatalogTreeNode)inTreeNode).RootDirectory));
+				productList.Insert(0, _producerDataElementsDataBase.GetCompanyNode(((CatalogTreeNode)inTreeNode).RootDirectory));
 			}
 			
 			
@@ -1598,21 +1562,21 @@ namespace Brivelin.CyCatalog
 					// index set by the last matching check.
 					if (auxNode is CatalogTreeNodeCategory)
 					{
-						lvi.ImageIndex = (int)ProducerCatImageIndex.Folder;
+						lvi.ImageIndex = (int)ProducerCatImageIndex.Category;
 					}
 					//
 
 					//
 					if (auxNode is CatalogTreeNodeProducer)
 					{
-						lvi.ImageIndex = (int)ProducerCatImageIndex.Producer;
+						lvi.ImageIndex = (int)ProducerCatImageIndex.Company;
 
 					}
 					//
 					if (auxNode is CatalogTreeNodeProduct)
 					{
 						//
-						lvi.ImageIndex = (int) ProducerCatImageIndex.Assembly;
+						lvi.ImageIndex = (int) ProducerCatImageIndex.Product;
 						ILoaderPreviewProvider previewProvider = IOManager.FindLoaderByExtension(((CatalogTreeNodeProduct)auxNode).AssemblyDrawingPath) as ILoaderPreviewProvider;
 						if (previewProvider != null)
 						{
@@ -1638,12 +1602,12 @@ namespace Brivelin.CyCatalog
 					//
 					if (auxNode is CatalogTreeNodeInfo)
 					{
-						lvi.ImageIndex = ((int)ProducerCatImageIndex.InformationNode);
+						lvi.ImageIndex = ((int)ProducerCatImageIndex.Information);
 					}
 					//
 					if (auxNode is CatalogTreeNodeProducerInfo)
 					{
-						lvi.ImageIndex = (int)ProducerCatImageIndex.InformationProducer;
+						lvi.ImageIndex = (int)ProducerCatImageIndex.Company;
 					}
 					//
 					_listViewDataBase.Items.Add(lvi);
@@ -1659,14 +1623,14 @@ namespace Brivelin.CyCatalog
 			//
 			if (_producerDataElementsDataBase == null)
 				_producerDataElementsDataBase
-					= new ProducerDataElements(GlobalConfig.DatabasePath);
+					= new AccessProvider(GlobalConfig.DatabasePath);
 
 			//
 			// alle Hersteller
 			//
 
 			ArrayList productList = null;
-			if (inCategoryNode.CategoryType == CatalogTreeNodeCategoryType.Architectcatalog)
+			if (inCategoryNode.CategoryType == CatalogTreeNodeCategoryType.ExternalDefined)
 			{
 				// Architect-catalog nodes carry an UpObject in AdvancedDataContainer, as built by
 				// TransformUPList.
@@ -1691,7 +1655,7 @@ namespace Brivelin.CyCatalog
 					}
 					//
 					//
-					productList = _producerDataElementsDataBase.CategoryListArchitect(_auxObject.ID, null);
+					productList = _producerDataElementsDataBase.GetNodeList(_auxObject.ID, null);
 					//
 					_catalogTreeViewDataBase.ShowNodeListForParentNode(productList, selectedNode, true);
 				}// die Produktebene
@@ -1699,10 +1663,10 @@ namespace Brivelin.CyCatalog
 			}
 			//
 			else
-				if (inCategoryNode.CategoryType == CatalogTreeNodeCategoryType.Producercatalog)
+				if (inCategoryNode.CategoryType == CatalogTreeNodeCategoryType.CatalogIncluded)
 				{
 					productList
-					= _producerDataElementsDataBase.GetProductsOrProducersFromDatabase(inCategoryNode, _databaseFilter);
+					= _producerDataElementsDataBase.GetProductNodes(inCategoryNode, _databaseFilter);
 
 					//
 					_catalogTreeViewDataBase.ShowNodeListForParentNode( productList, selectedNode, true);
@@ -1721,10 +1685,10 @@ namespace Brivelin.CyCatalog
 			//
 			if (_producerDataElementsDataBase == null)
 				_producerDataElementsDataBase
-					= new ProducerDataElements(GlobalConfig.DatabasePath);
+					= new AccessProvider(GlobalConfig.DatabasePath);
 			//
 			ArrayList productList
-			= _producerDataElementsDataBase.GetNextOrProductsOrModels(inProductNode, _databaseFilter);
+			= _producerDataElementsDataBase.GetProductNodes(inProductNode, _databaseFilter);
 			//
 			if (productList.Count > 0)
 			{
@@ -1758,7 +1722,7 @@ namespace Brivelin.CyCatalog
 			if (myProducerInfoForm.DataChanged)
 			{
 				// refresh tree!
-				_producerDataElementsDataBase.WriteProducerChanges(inArchitectNode);
+				_producerDataElementsDataBase.FillCompanyNode(inArchitectNode);
 			}
 		}
 		//
@@ -1773,7 +1737,7 @@ namespace Brivelin.CyCatalog
 		private void onInvokeFilter(bool auxProducerType, bool auxProductType, bool auxArchitectType)
 		{
 			if (_producerDataElementsDataBase == null)
-				_producerDataElementsDataBase = new ProducerDataElements(GlobalConfig.DatabasePath);
+				_producerDataElementsDataBase = new AccessProvider(GlobalConfig.DatabasePath);
 
 			// The flags are checked in order, and only the first true one loads. With all three
 			// false the tree keeps its content.
@@ -1781,7 +1745,7 @@ namespace Brivelin.CyCatalog
 			{
 				_catalogTreeViewDataBase.ClearTree();
 				ArrayList databaseObjProducerList
-				= _producerDataElementsDataBase.GetProducersFromDatabase();
+				= _producerDataElementsDataBase.GetProducerNodes();
 				//
 				_catalogTreeViewDataBase.ShowNodeList(databaseObjProducerList, true);
 			}
@@ -1832,7 +1796,7 @@ namespace Brivelin.CyCatalog
 						CatalogTreeNodeCategory auxCatalogTreeNodeCategory
 						= new CatalogTreeNodeCategory();
 						//
-						auxCatalogTreeNodeCategory.CategoryType = CatalogTreeNodeCategoryType.Architectcatalog;
+						auxCatalogTreeNodeCategory.CategoryType = CatalogTreeNodeCategoryType.ExternalDefined;
 						auxCatalogTreeNodeCategory.NodeType = CatalogTreeNodeType.Category;
 						auxCatalogTreeNodeCategory.PreviewDescription = inUPItem.Preview;
 						//
@@ -1950,7 +1914,7 @@ namespace Brivelin.CyCatalog
 			CyFileType auxFileType;
 			auxFileType = IOManager.GetTypeOfFile(inFilePath);
 			//
-			if (auxFileType == CyFileType.Assembly)
+			if (auxFileType == CyFileType.Object)
 			{
 
 				InfoObject io = new InfoObject(inFilePath, inFileName);
@@ -1976,7 +1940,7 @@ namespace Brivelin.CyCatalog
 			if (auxFileType == CyFileType.Material)
 			{
 				MaterialHandler _materialHandler = new MaterialHandler(inFilePath);
-				if (_materialHandler.ShowDialog(this.Parent.Parent, DialogCreateFlags.ModalApplDialog) == DialogResult.OK)
+				if (_materialHandler.ShowDialog(this.Parent.Parent, DialogCreateFlags.None) == DialogResult.OK)
 				{
 					listView.UpdateListView();
 				}
@@ -1994,7 +1958,7 @@ namespace Brivelin.CyCatalog
 		private void onProductPreview(CatalogTreeNodeProduct inCatalogTreeNodeProduct)
 		{
 			//
-			if (inCatalogTreeNodeProduct.ProductType == CyFileType.Assembly)
+			if (inCatalogTreeNodeProduct.ProductType == CyFileType.Object)
 			{
 				InfoObject io = new InfoObject(inCatalogTreeNodeProduct.AssemblyDrawingPath, String.Empty);
 				if (io.ShowDialog() == DialogResult.OK)
@@ -2013,7 +1977,7 @@ namespace Brivelin.CyCatalog
 			if (inCatalogTreeNodeProduct.ProductType == CyFileType.Material)
 			{
 				//
-				if (new MaterialHandler(inCatalogTreeNodeProduct.AssemblyDrawingPath).ShowDialog(Brivelin.CyCore.Application.MDIWindow, DialogCreateFlags.ModalApplDialog) == DialogResult.OK)
+				if (new MaterialHandler(inCatalogTreeNodeProduct.AssemblyDrawingPath).ShowDialog(Brivelin.CyCore.Application.MDIWindow, DialogCreateFlags.None) == DialogResult.OK)
 				{
 					listView.UpdateListView();
 				}
@@ -2036,7 +2000,7 @@ namespace Brivelin.CyCatalog
 				// AEC shares the object menu. Categories without a case, such as Graphics2D, get
 				// no context menu.
 				case CatalogCategoryType.Objects:
-				case CatalogCategoryType.AEC:
+				case CatalogCategoryType.AECElements:
 					this.ContextMenu =objectContextMenu;
 					break;
 				case CatalogCategoryType.Materials:
@@ -2330,13 +2294,13 @@ namespace Brivelin.CyCatalog
 
 		private void SearchProducts()
 		{
-			CyFileType searchType = CyFileType.Undefined;
+			CyFileType searchType = CyFileType.Unknown;
 
 			switch (currentCategory)
 			{
 				case CatalogCategoryType.Objects:
-				case CatalogCategoryType.AEC:
-					searchType = CyFileType.Assembly;
+				case CatalogCategoryType.AECElements:
+					searchType = CyFileType.Object;
 					break;
 				case CatalogCategoryType.Graphics2D:
 					searchType = CyFileType.Graphics2D;
@@ -2345,7 +2309,7 @@ namespace Brivelin.CyCatalog
 
 
 			// Any other category leaves searchType Undefined, and nothing opens.
-			if (searchType == CyFileType.Assembly || searchType == CyFileType.Graphics2D)
+			if (searchType == CyFileType.Object || searchType == CyFileType.Graphics2D)
 			{
 				CyOpenFileDialog myOpenFileDialog
 				= new CyOpenFileDialog(searchType, IOManager.IORegistry[searchType].Loaders);
@@ -2452,7 +2416,7 @@ namespace Brivelin.CyCatalog
 		private Boolean onCanProductSearch()
 		{
 			if (currentCategory == CatalogCategoryType.Objects ||
-					currentCategory == CatalogCategoryType.AEC ||
+					currentCategory == CatalogCategoryType.AECElements ||
 					currentCategory == CatalogCategoryType.Graphics2D)
 				return true;
 
@@ -2467,8 +2431,8 @@ namespace Brivelin.CyCatalog
 			switch (currentCategory)
 			{
 				case CatalogCategoryType.Objects:
-				case CatalogCategoryType.AEC:
-					return IOManager.IORegistry[CyFileType.Assembly].LoadableFileTypes;
+				case CatalogCategoryType.AECElements:
+					return IOManager.IORegistry[CyFileType.Object].LoadableFileTypes;
 				case CatalogCategoryType.Textures:
 				case CatalogCategoryType.Symbols2D:
 				case CatalogCategoryType.Backgrounds:
@@ -2628,7 +2592,7 @@ namespace Brivelin.CyCatalog
 			// 
 			this.listView.AutoUpdate = true;
 			this.listView.BorderStyle = System.Windows.Forms.BorderStyle.None;
-			this.listView.CatalogView = Brivelin.CyGUI.Controls.CatalogViewType.LargeIcon;
+			this.listView.CatalogView = Brivelin.CyGUI.Controls.CatalogViewType.LargeItems;
 			this.listView.CurrentPath = "";
 			resources.ApplyResources(this.listView, "listView");
 			this.listView.Name = "listView";

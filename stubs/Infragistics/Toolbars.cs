@@ -35,6 +35,8 @@ namespace Infragistics.Win.UltraWinToolbars
         public string ToolTipText { get; set; }
         public string CustomizerCaption { get; set; }
         public int Width { get; set; }
+        public int MinWidth { get; set; }
+        public int MaxWidth { get; set; }
         public string StatusText { get; set; }
         public string Category { get; set; }
         public ToolDisplayStyle DisplayStyle { get; set; }
@@ -88,6 +90,35 @@ namespace Infragistics.Win.UltraWinToolbars
     public class StateButtonTool : ButtonTool
     {
         public StateButtonTool(string key) : base(key) { }
+        public StateButtonTool(string key, string optionSetKey) : base(key) { OptionSetKey = optionSetKey; }
+        /// <summary>The option set the button belongs to; checking it unchecks the others of that set.</summary>
+        public string OptionSetKey { get; set; }
+        public override bool Checked
+        {
+            get { return base.Checked; }
+            set
+            {
+                base.Checked = value;
+                if (value && !string.IsNullOrEmpty(OptionSetKey) && Manager != null)
+                    foreach (var t in Manager.Tools)
+                        if (t != this && t is StateButtonTool other && other.OptionSetKey == OptionSetKey) other.Checked = false;
+                Manager?.RequestRefresh();
+            }
+        }
+    }
+
+    /// <summary>A group of state buttons of which one at most is checked.</summary>
+    public class OptionSet
+    {
+        public OptionSet(string key) { Key = key; }
+        public string Key { get; }
+        public bool AllowAllUp { get; set; } = true;
+    }
+
+    /// <summary>A text field on a toolbar; here shown as its caption.</summary>
+    public class TextBoxTool : LabelTool
+    {
+        public TextBoxTool(string key) : base(key) { }
     }
 
     public class LabelTool : ToolBase
@@ -100,6 +131,15 @@ namespace Infragistics.Win.UltraWinToolbars
     {
         public ControlContainerTool(string key) : base(key) { }
         public Control Control { get; set; }
+    }
+
+    /// <summary>A drop-down list of the items of its value list; choosing one raises the manager's ToolValueChanged.</summary>
+    public class ComboBoxTool : ToolBase
+    {
+        public ComboBoxTool(string key) : base(key) { }
+        public Infragistics.Win.ValueList ValueList { get; set; } = new Infragistics.Win.ValueList();
+        public int MaxLength { get; set; }
+        public object SelectedItem { get; set; }
     }
 
     public class PopupMenuTool : ToolBase
@@ -218,6 +258,9 @@ namespace Infragistics.Win.UltraWinToolbars
         public bool IsMainMenuBar { get; set; }
         public bool Visible { get { return visible; } set { visible = value; Manager?.RequestRefresh(); } }
         public ToolsCollection Tools { get; }
+        public ToolsCollection NonInheritedTools { get { return Tools; } }
+        public DockedPosition DockedPosition { get; set; }
+        public ToolbarSettings Settings { get; } = new ToolbarSettings();
     }
 
     public class ToolbarsCollection : List<UltraToolbar>
@@ -231,6 +274,12 @@ namespace Infragistics.Win.UltraWinToolbars
     public class ToolbarSettings
     {
         public DefaultableBoolean AllowCustomize { get; set; }
+        public DefaultableBoolean AllowDockBottom { get; set; }
+        public DefaultableBoolean AllowDockLeft { get; set; }
+        public DefaultableBoolean AllowDockRight { get; set; }
+        public DefaultableBoolean AllowDockTop { get; set; }
+        public DefaultableBoolean AllowFloating { get; set; }
+        public DefaultableBoolean AllowHiding { get; set; }
     }
 
     public class ToolClickEventArgs : EventArgs
@@ -240,6 +289,13 @@ namespace Infragistics.Win.UltraWinToolbars
         public object ListToolItem { get; }
     }
     public delegate void ToolClickEventHandler(object sender, ToolClickEventArgs e);
+
+    public class ToolEventArgs : EventArgs
+    {
+        public ToolEventArgs(ToolBase tool) { Tool = tool; }
+        public ToolBase Tool { get; }
+    }
+    public delegate void ToolEventHandler(object sender, ToolEventArgs e);
 
     /// <summary>Holds the tools and the ribbon; the dock area of the top edge shows them.</summary>
     public class UltraToolbarsManager : Component, ISupportInitialize
@@ -263,9 +319,19 @@ namespace Infragistics.Win.UltraWinToolbars
         public int ShowFullMenusDelay { get; set; }
         public int DesignerFlags { get; set; }
         public bool IsGlassSupported { get; set; }
+        public Appearance Appearance { get; set; } = new Appearance();
+        public Size ImageSizeSmall { get; set; }
+        public Size ImageSizeLarge { get; set; }
+        public bool LockToolbars { get; set; }
+        public bool MdiMergeable { get; set; }
+        public DefaultableBoolean UseOsThemes { get; set; }
+        public DefaultableBoolean UseFlatMode { get; set; }
+        public List<OptionSet> OptionSets { get; } = new List<OptionSet>();
         private bool visible = true;
         public bool Visible { get { return visible; } set { visible = value; RequestRefresh(); } }
         public event ToolClickEventHandler ToolClick;
+        public event ToolEventHandler ToolValueChanged;
+        internal void OnToolValueChanged(ToolBase tool) { ToolValueChanged?.Invoke(this, new ToolEventArgs(tool)); }
 
         public void BeginInit() { }
         public void EndInit() { RequestRefresh(); }
@@ -423,6 +489,21 @@ namespace Infragistics.Win.UltraWinToolbars
             }
             var image = ImageOf(shared, false) ?? shared.AppearancesSmall.AppearanceOnToolbar?.GetImage(manager.ImageListSmall);
             bool imageOnly = image != null && (shared.DisplayStyle == ToolDisplayStyle.Default || shared.DisplayStyle == ToolDisplayStyle.ImageOnlyOnToolbars);
+            if (root is ComboBoxTool combo)
+            {
+                var box = new ToolStripComboBox { DropDownStyle = ComboBoxStyle.DropDownList, ToolTipText = shared.ToolTipText };
+                if (shared.Width > 0) box.Size = new Size(shared.Width, box.Height);
+                var items = new List<Infragistics.Win.ValueListItem>(combo.ValueList.ValueListItems);
+                if (combo.ValueList.SortStyle != Infragistics.Win.ValueListSortStyle.None)
+                {
+                    items.Sort((a, b) => string.Compare(a.ToString(), b.ToString(), StringComparison.CurrentCulture));
+                    if (combo.ValueList.SortStyle == Infragistics.Win.ValueListSortStyle.Descending) items.Reverse();
+                }
+                foreach (var i in items) box.Items.Add(i);
+                if (combo.SelectedItem != null) box.SelectedItem = combo.SelectedItem;
+                box.SelectedIndexChanged += (s, e) => { combo.SelectedItem = box.SelectedItem; manager.OnToolValueChanged(combo); };
+                return box;
+            }
             if (root is LabelTool)
             {
                 return new ToolStripLabel(shared.Caption, image) { DisplayStyle = imageOnly ? ToolStripItemDisplayStyle.Image : ToolStripItemDisplayStyle.ImageAndText, ToolTipText = shared.ToolTipText };

@@ -8,7 +8,6 @@ using System.Globalization;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyCore.Serialization;
-using Brivelin.CyCore.Utility;
 using Brivelin.CyGUI.Controls.CatalogTreeView;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.IO;
@@ -462,7 +461,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
 
     private void OnButtonLoadLogo(object sender, System.EventArgs e)
     {
-      CyOpenFileDialog dialog = new CyOpenFileDialog(CyFileType.CyPicture, IOManager.IORegistry [CyFileType.CyPicture].Loaders);
+      CyOpenFileDialog dialog = new CyOpenFileDialog(CyFileType.Image, IOManager.IORegistry [CyFileType.Image].Loaders);
       dialog.InitialFolder = new FileSystemFolder(GlobalConfig.DatabasePath);
 
       if (dialog.ShowDialog(this) == System.Windows.Forms.DialogResult.OK)
@@ -475,7 +474,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
 
     private void OnButtonReset(object sender, System.EventArgs e)
     {
-      CyOpenFileDialog dialog = new CyOpenFileDialog(CyFileType.CyPicture, IOManager.IORegistry [CyFileType.CyPicture].Loaders);
+      CyOpenFileDialog dialog = new CyOpenFileDialog(CyFileType.Image, IOManager.IORegistry [CyFileType.Image].Loaders);
       dialog.InitialFolder = new FileSystemFolder(GlobalConfig.DatabasePath);
 
       if (dialog.ShowDialog(this) == System.Windows.Forms.DialogResult.OK)
