@@ -5,10 +5,8 @@ using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CySolid.Sketch;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo;
-using Brivelin.CySolid.EntityData;
 using System.Runtime.Serialization;
 
 namespace Brivelin.AECPlus.BatiRoof

@@ -9,7 +9,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.PrilaZo;
 using GarmeZo;
-using batiUtils;
 
 namespace Brivelin.AECPlus.BatiRoof
 {

@@ -1,13 +1,9 @@
 using System;
 using System.Runtime.Serialization;
 using System.Windows.Forms;
-using Brivelin.CyCore.Colors;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.PrilaZo;
-using Brivelin.CyMath.Solid;
-using Brivelin.AECPlus.BatiRoof.Properties;
-using Brivelin.CyCore.Undo;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo.Configuration;
 

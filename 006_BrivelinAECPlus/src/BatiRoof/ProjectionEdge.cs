@@ -6,7 +6,6 @@ using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyGUI.Base;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Graphics;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;

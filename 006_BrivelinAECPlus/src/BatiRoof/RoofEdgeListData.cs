@@ -12,7 +12,6 @@ using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using GarmeZo;
-using Brivelin.AECPlus.Elements.Roof.Shapes;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
 

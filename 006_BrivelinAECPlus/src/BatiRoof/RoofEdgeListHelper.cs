@@ -1,8 +1,6 @@
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.AECPlus.Elements;
-using Brivelin.CyMath.Solid.BRep;
-using Brivelin.CyCore.Undo;
 using Brivelin.CyMath;
 using System.Collections;
 using System.Collections.Generic;

@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using Infragistics.Win.Misc;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
-using Brivelin.CyAEC.UI.Components;
 
 namespace Brivelin.AECPlus.BatiRoof
 {

@@ -12,8 +12,6 @@ using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore;
 using Brivelin.PrilaZo;
-using Brivelin.CyAEC.Elements.BackElements;
-using Brivelin.CyNcStruct.Filter;
 using Brivelin.AECPlus.NcStruct.CAM.Drilling;
 using Brivelin.AECPlus.NcStruct.CAM.Birdmouths;
 using Brivelin.AECPlus.Elements.Beams;

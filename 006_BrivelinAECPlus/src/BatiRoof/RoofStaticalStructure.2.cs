@@ -1,15 +1,11 @@
 using System;
 using A;
 using GarmeZo;
-using Brivelin.CyAEC.Elements.Facade;
 using Brivelin.CyAEC.Elements.Roof;
-using Brivelin.CyCore.Displays.ObjectHandles;
-using Brivelin.CyCore.Solids.GeoCore;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
-using Brivelin.CyNcStruct.CncMachine;
 using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.PrilaZo;
 using Brivelin.AECPlus.Elements.Roof;

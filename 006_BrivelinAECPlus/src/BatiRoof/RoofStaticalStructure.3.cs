@@ -5,35 +5,24 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Geo;
 
 using Brivelin.PrilaZo;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
-using Brivelin.CyNcStruct.NcProperty;
-using Brivelin.CyNcStruct.Parameter;
 using Brivelin.CyNcStruct.Lib3D;
 
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements.Roof;
-using Brivelin.CyAEC.Elements.Construction;
 using Brivelin.CyAEC.Elements.Openings;
-using Brivelin.CyAEC.Visualization;
-using Brivelin.CyAEC.Enum;
-using Brivelin.CyAEC.Base;
-using Brivelin.CyAEC.NcStruct.CAM.CncMilling;
 
 using Brivelin.AECPlus.Elements.Roof;
 using Brivelin.AECPlus.Elements.Beams;
 
 using GarmeZo;
-using Brivelin.CyCore.Interfaces;
 using Brivelin.CyGUI;
 using Brivelin.AECPlus.NcStruct.CAM.HouseLapJoints;
 using System.Diagnostics;
-using Brivelin.AECPlus.NcStruct.CAM.HouseRidgeJoints;
 
-using CyAEC.Top;
 using A;
 namespace Brivelin.AECPlus.BatiRoof
 {

@@ -3,7 +3,6 @@ using System.Collections;
 
 using A;
 using GarmeZo;
-using Brivelin.AECPlus.Types;
 using Brivelin.AECPlus.Elements;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.Roof;

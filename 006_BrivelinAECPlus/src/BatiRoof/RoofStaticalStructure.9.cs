@@ -20,9 +20,6 @@ using Brivelin.CySolid.Collections;
 using Brivelin.CySolid;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.Roof;
-using Brivelin.AECPlus.Elements.Roof.C00.RoofComponents;
-using Brivelin.CyAEC.Elements.Beams;
-using Brivelin.CyAEC.Elements.Roof.C01.RoofComponents;
 using GarmeZo;
 using GarmeZo.C01;
 

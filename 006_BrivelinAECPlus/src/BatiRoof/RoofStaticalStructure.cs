@@ -4,15 +4,12 @@ namespace Brivelin.AECPlus.BatiRoof
 	using System.Collections;
 	using System.Data;
 
-	using batiUtils;
 
 	using Brivelin.AECPlus;
 	using Brivelin.AECPlus.GeoTools;
 	using Brivelin.CyAEC;
-	using Brivelin.CyAEC.Aec;
 	using Brivelin.CyAEC.Elements;
 	using Brivelin.CyAEC.Elements.Roof;
-	using Brivelin.CyAEC.Style;
 	using Brivelin.CyCore;
 	using Brivelin.CyCore.Collections;
 	using Brivelin.CyMath;

@@ -5,11 +5,9 @@ using System.Collections;
 using System.Collections.Generic;
 
 using Brivelin.PrilaZo;
-using Brivelin.CyGUI.Forms;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Attributes;
 
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
@@ -17,7 +15,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
 
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Attributes;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Roof;
 

@@ -1,6 +1,5 @@
 using System;
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Kernel;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Export;
 using Brivelin.CyMath;

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using Brivelin.AECPlus.Elements.Wood;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.CyAEC;
 using Brivelin.CyCore;

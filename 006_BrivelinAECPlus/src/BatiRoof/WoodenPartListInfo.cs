@@ -6,21 +6,17 @@ using System.Collections;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Relation;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.Roof;
 
 
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Settings;
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements.Roof;
 
-using Brivelin.CyGUI.CGUtil;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath;
 using Brivelin.CySolid;
-using Brivelin.PrilaZo.Interfaces;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.CyNcStruct.PartsList;

@@ -3,16 +3,13 @@ using System.Linq;
 using System.Text;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Forms.PropertyControls;
 using Brivelin.CyCore;
 using Brivelin.CyMath;
 using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
 using Brivelin.MeltaBex;
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Exceptions;
 using Brivelin.CyCore.Collections;
-using Brivelin.MeltaBex.VisuMaterials;
 using Brivelin.PrilaZo.Attributes;
 using System.Drawing;
 using Brivelin.CyMath.Collections;
@@ -20,9 +17,7 @@ using Brivelin.MeltaBex.Public;
 using Brivelin.AECPlus.Elements.Beams;
 using GarmeZo;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyCore.Configurations;
 using Brivelin.CyNcStruct;
-using Brivelin.PrilaZo.VisuMaterialConstants;
 
 namespace Brivelin.AECPlus.Elements
 {

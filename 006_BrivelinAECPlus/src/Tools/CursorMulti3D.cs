@@ -9,17 +9,13 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Shapes;
 using Brivelin.CyCore.Tools;
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Commands;
 using Brivelin.MeltaBex;
-using Brivelin.MeltaBex.GeoWriter;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CySolid;
 using Brivelin.CyNcStruct;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Nci;
 
 using Brivelin.AECPlus.Elements.Roof;
 

@@ -1,11 +1,8 @@
-using Brivelin.AECPlus.Tools.Wall;
 using Brivelin.CyCore;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CySolid.Core;
-using Brivelin.CySolid.Solids;
 using Brivelin.MeltaBex;
 using System;
 using System.Windows.Forms;

@@ -2,14 +2,9 @@ using System;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Sketches;
 using Brivelin.CyGUI.Controls;
-using Brivelin.CyGUI.Demo;
-using Brivelin.CyGUI.Dialogs;
-using Brivelin.CyGUI.Common;
 using Brivelin.CyCore;
 using Brivelin.AECPlus.Tools;
-using Brivelin.AECPlus.Data;
 using Brivelin.AECPlus;
-using Brivelin.PrilaZo.Files;
 using System.Drawing;
 using System.Diagnostics;
 
@@ -18,9 +13,6 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using Brivelin.AECPlus.Elements;
-using Brivelin.AECPlus.File;
-using Brivelin.AECPlus.VarList;
-using Brivelin.AECPlus.VarSet;
 
 namespace Brivelin.AECPlus.Tools
 {

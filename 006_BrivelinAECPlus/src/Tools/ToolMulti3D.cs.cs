@@ -15,25 +15,17 @@ using Brivelin.CyCore.Guides;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.Operations;
 using Brivelin.CyCore.Views;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex;
-using Brivelin.CyCore.Dlg;
 using Brivelin.AECPlus.Elements.Beams;
-using Brivelin.AECPlus.Elements.Doors;
-using Brivelin.CyCore.BObjects;
-using Brivelin.AECPlus.Operations;
 using Brivelin.CyAEC;
 using Brivelin.AECPlus;
-using Brivelin.CyAEC.Wnd;
 
 using GarmeZo;
 
 using Brivelin.AECPlus.SteelWork;
 
-using Brivelin.CyGUI.Dlg;
-using Brivelin.CyGUI.Dlg.Controls;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.AECPlus.Elements.Roof;

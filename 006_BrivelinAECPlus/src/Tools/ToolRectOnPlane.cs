@@ -4,9 +4,7 @@ using System.Windows.Forms;
 using Brivelin.CyMath;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyAEC.Types;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyGUI.Forms;
 
 namespace Brivelin.AECPlus.Tools
 {

@@ -1,5 +1,3 @@
-using Brivelin.CyGUI.Extras;
-using Brivelin.CyGUI.Skins;
 using Brivelin.PrilaZo;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinEditors;

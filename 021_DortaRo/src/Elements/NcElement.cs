@@ -15,7 +15,6 @@ using Brivelin.CySolid.Collections;
 
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Materials;
-using Brivelin.CyAECCmd;
 
 using Brivelin.PrilaZo;
 using Brivelin.CyNcStruct;

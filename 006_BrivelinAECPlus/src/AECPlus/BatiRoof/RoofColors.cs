@@ -1,7 +1,6 @@
 using System;
 
 using Brivelin.CyNcStruct;
-using Brivelin.CyNcStruct.Paint;
 using Brivelin.CyNcStruct.Lib3D;
 
 
@@ -18,13 +17,10 @@ using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.AECPlus.Elements;
 
 
-using Brivelin.CyCore.Relation;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.CyAEC.Elements;
 
 using System.Windows.Forms;
-using Brivelin.PrilaZo.Interfaces;
-using Brivelin.CyCore.Relation.Interfaces;
 
 
 namespace AECPlus.BatiRoof

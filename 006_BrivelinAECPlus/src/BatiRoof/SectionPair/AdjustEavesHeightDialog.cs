@@ -6,7 +6,6 @@ using System;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
-using Brivelin.AEC;
 using Brivelin.AECPlus.Tools;
 using Brivelin.CyGUI.Controls;
 using Brivelin.CyMath;

@@ -3,20 +3,15 @@ using Brivelin.AECPlus.Tools;
 using Brivelin.CyCore;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Sketches;
-using Brivelin.CyCore.BaseLists;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyAEC.Elements.Roof;
 using System.Windows.Forms;
 using Brivelin.PrilaZo;
-using Brivelin.CyCore.Attributes;
-using Brivelin.PrilaZo.AppSettings;
 using System.Drawing;
 using Brivelin.CyGUI.Drawing;
 using Infragistics.Win.Misc;
-using Brivelin.CyCore.Dialogs;
-using Brivelin.CyCore.DataProperties;
 
 namespace Brivelin.AECPlus.BatiRoof.SectionPair
 {

@@ -1,4 +1,3 @@
-using Brivelin.CyAEC.Elements.Beams;
 using Brivelin.PrilaZo;
 using System;
 

@@ -15,7 +15,6 @@ using Brivelin.AECPlus.Tools;
 using Brivelin.AECPlus.Elements.Common;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.Roof;
-using Brivelin.AECPlus.Elements.Polygons;
 using GarmeZo;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.AECPlus.BatiRoof;

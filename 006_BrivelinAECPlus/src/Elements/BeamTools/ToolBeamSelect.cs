@@ -6,8 +6,6 @@ using Brivelin.AECPlus.Tools;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Geometry;
-using Brivelin.CyCore.Groups;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;

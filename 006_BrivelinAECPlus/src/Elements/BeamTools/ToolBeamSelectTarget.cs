@@ -4,7 +4,6 @@ using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Groups;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;

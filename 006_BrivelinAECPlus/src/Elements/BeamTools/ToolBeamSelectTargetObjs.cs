@@ -5,18 +5,11 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
-using Brivelin.CyMath.Primitive;
-using Brivelin.CyMath.Contouring2D;
 
-using Brivelin.CySolid.Polyline;
-using Brivelin.CySolid.LSplines;
-using Brivelin.CySolid.BAreaMeasure;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Guides;
-using Brivelin.CyCore.Annotations;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Viewport;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Graphics3D;
@@ -24,10 +17,8 @@ using Brivelin.CyCore.Graphics3D;
 using Brivelin.PrilaZo.Configuration;
 
 using Brivelin.MeltaBex;
-using Brivelin.MeltaBex.Materials;
 
 using Brivelin.CyAEC.Collections;
-using Brivelin.CyAEC.Schedules;
 
 using Brivelin.CyNcStruct.Lib3D;
 

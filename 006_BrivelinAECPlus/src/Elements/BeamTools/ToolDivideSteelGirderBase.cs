@@ -8,17 +8,10 @@ using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.UndoRedo;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.GeoMath;
-using Brivelin.CyMath.Scanlines;
 using Brivelin.PrilaZo;
-using Brivelin.CyGui;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Elements.Structures;
 using Brivelin.AECPlus.Elements.Roof;
 using Brivelin.AECPlus.Elements.Beams;
-using Brivelin.AECPlus.Elements.Extensions;
-using Brivelin.AECPlus.Elements.Extensions.Gables.Setbacks;
-using Brivelin.AECPlus.Elements.Steels;
 using Brivelin.AECPlus.Tools;
 
 using Cursor = Brivelin.CyCore.Cursors.Cursor;

@@ -5,26 +5,19 @@ using System.Windows.Forms;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Controls;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Guides;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.GeoMath;
-using Brivelin.CyMath.Scanlines;
 using Brivelin.PrilaZo;
 using Brivelin.CyNcStruct;
-using Brivelin.CyGui;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Elements.Structures;
 using Brivelin.AECPlus.Elements.Roof;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.BeamTools;
-using Brivelin.AECPlus.Elements.Extensions;
 using Brivelin.AECPlus.Tools;
-using Brivelin.AECPlus.Elements.Extensions.Gables.Setbacks;
 
 using Cursor = Brivelin.CyCore.Cursors.Cursor;
 using Application = Brivelin.CyCore.Application;

@@ -1,4 +1,3 @@
-using Brivelin.CyAEC.Elements.Beams;
 
 namespace Brivelin.AECPlus.Elements.BeamTools;
 

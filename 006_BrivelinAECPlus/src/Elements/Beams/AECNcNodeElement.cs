@@ -8,20 +8,11 @@ using System.Drawing;
 using Brivelin.CyCore;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Attributes;
-using Brivelin.CyCore.Elements;
-using Brivelin.CyCore.Logging;
-using Brivelin.CyCore.Materials;
-using Brivelin.CyCore.Materials.Collections;
-using Brivelin.CyCore.Utils;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyGUI.Dialogs;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Lib3D;
-using Brivelin.CyMath.Transformation;
 using Brivelin.PrilaZo;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
@@ -34,17 +25,11 @@ using Brivelin.AECPlus.NcStruct.Solids;
 
 using Brivelin.AECPlus.Elements.Common;
 using Brivelin.AECPlus.Tools;
-using Brivelin.AECPlus.Project;
 
 using A = Batiment.Core.Structor;
-using Brivelin.CyCore.Collections.Documents;
-using Brivelin.CyCore.Documents;
-using Brivelin.CyCore.Managers;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Materials;
-using Brivelin.CyCore.Attributes.Collections;
-using Brivelin.CyCore.Collections.Elements.Beams;
 
 namespace Brivelin.AECPlus.Elements.Beams
 {

@@ -15,7 +15,6 @@ namespace Brivelin.AECPlus.Elements.Beams
   using Brivelin.PrilaZo.Attributes;
   using Brivelin.PrilaZo.Configuration;
 
-  using Brivelin.AECPlus.Common;
   using Brivelin.AECPlus.Elements.Common;
 
   [Serializable]

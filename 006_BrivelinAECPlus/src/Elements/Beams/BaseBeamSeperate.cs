@@ -10,20 +10,12 @@ using Brivelin.CyMath;
 using Brivelin.CyNcStruct;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
-using Brivelin.MeltaBex.Base;
 using Brivelin.CyCore.Tools;
 
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Solids;
-using Brivelin.CyAEC.UndoRedo;
 
 
-using Brivelin.AECPlus.Machining;
-using Brivelin.AECPlus.Managers;
 using Brivelin.AECPlus.Elements.Common;
-using Brivelin.AECPlus.Managers.CloneMan;
-using Brivelin.AECPlus.Settings.BeamMachining;
-using Brivelin.AECPlus.Elements.Definitions;
 
 namespace Brivelin.AECPlus.Elements.Beams
 {

@@ -6,12 +6,10 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyGUI;
 using Brivelin.CyCore.UndoRedo;
-using Brivelin.CyAEC.Tools;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyMath;
 
 using Brivelin.AECPlus.Elements;
-using Brivelin.AECPlus.Elements.Areas;
 using Brivelin.AECPlus.Elements.Common;
 
 namespace Brivelin.AECPlus.Elements.Beams

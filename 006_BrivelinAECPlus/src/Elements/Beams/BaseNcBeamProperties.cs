@@ -1,11 +1,7 @@
 using System;
 using System.Runtime.Serialization;
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.PropGui;
-using Brivelin.CyAEC.PropGui.BaseDialog;
-using Brivelin.CyAEC.PropGui.ClassDialog;
 using Brivelin.CyCore;
-using Brivelin.CyCore.PropGui.ClassDialog;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyNcStruct;

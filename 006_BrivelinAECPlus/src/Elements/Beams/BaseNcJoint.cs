@@ -2,18 +2,14 @@ using System;
 using System.Collections.Generic;
 using System.Runtime.Serialization;
 
-using Brivelin.AECPlus.Elements.SteelStructures;
 using Brivelin.AECPlus.Resources;
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Materials;
-using Brivelin.CyAEC.Modeling;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.Visual;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Controls.ChildObjects;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;

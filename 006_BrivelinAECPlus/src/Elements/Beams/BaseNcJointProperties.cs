@@ -2,16 +2,12 @@ using System;
 using System.Runtime.Serialization;
 using System.Windows.Forms;
 
-using Brivelin.AECPlus.Dialogs.PropertySheets;
-using Brivelin.AECPlus.Dialogs.PropPageViews;
 using Brivelin.AECPlus.Elements.Common;
-using Brivelin.AECPlus.Elements.SteelStructures;
 using Brivelin.AECPlus.Resources;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Text;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Controls.ChildObjects;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;

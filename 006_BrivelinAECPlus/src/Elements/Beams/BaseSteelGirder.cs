@@ -5,7 +5,6 @@ using System.Runtime.Serialization;
 using System.Text;
 using Brivelin.AECPlus.SteelWork;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.VisuMan3D;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyGUI.Base;

@@ -3,21 +3,16 @@ namespace Brivelin.AECPlus.Elements.Beams
     using System;
     using System.Windows.Forms;
     using Brivelin.CyGUI.Base;
-    using Brivelin.CyGUI.Runtime.ObjProps;
     using Brivelin.AECPlus.Elements.Common;
     using Brivelin.CyAEC;
     using Brivelin.CyAEC.Materials;
     using Brivelin.CyCore;
     using Brivelin.CyMath;
     using Brivelin.CyNcStruct;
-    using Brivelin.CyNcStruct.Ctrls;
     using Brivelin.CyNcStruct.Solids;
     using Brivelin.PrilaZo;
     using Brivelin.PrilaZo.Configuration;
-    using Brivelin.NcPostProc;
     using Brivelin.Preview;
-    using Brivelin.PreviewCtrlSets.Elements.Beams;
-    using Brivelin.AECPlus.Elements.Beams.Ctrls;
     using System.Runtime.Serialization;
 
     /// <summary>

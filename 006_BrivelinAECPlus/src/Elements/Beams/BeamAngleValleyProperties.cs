@@ -8,18 +8,13 @@ using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Tools;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyCore.UndoRedo;
-using Brivelin.CySolid.Geometry;
 using Brivelin.CySolid;
-using Brivelin.CySolid.Utility.PolySegment;
-using Brivelin.AECPlus.Elements.Common.Materials;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinEditors;
 using Brivelin.AECPlus.Elements.Common;
-using Brivelin.CyAEC.Elements.Contacts.GeometricalContact;
 using System.Runtime.Serialization;
 
 namespace Brivelin.AECPlus.Elements.Beams

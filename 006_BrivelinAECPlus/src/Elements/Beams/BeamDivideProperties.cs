@@ -4,14 +4,8 @@ namespace Brivelin.AECPlus.Elements.Beams
     using System.Runtime.Serialization;
     using System.Windows.Forms;
     using Brivelin.CyGUI.Base;
-    using Brivelin.CyGUI.Base.EditCtrls;
-    using Brivelin.CyGUI.Base.EditCtrls.CtrlValues;
-    using Brivelin.CyGUI.Runtime;
-    using Brivelin.CyGUI.Runtime.ObjProps;
     using Brivelin.AECPlus.Elements.Common;
-    using Brivelin.CyGUI.UI;
     using Brivelin.PrilaZo;
-    using Brivelin.NcPostProc;
     using Brivelin.Preview;
 
     /// <summary>

@@ -1,17 +1,13 @@
-using Brivelin.CyAEC.DIN;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Util;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Guides;
-using Brivelin.CyCore.Util;
 using Brivelin.CyMath;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.PrilaZo;
 using Brivelin.Preview;
-using Brivelin.Visualize.VisualizationObjects;
 using System;
 using System.Collections;
 using System.Collections.Generic;

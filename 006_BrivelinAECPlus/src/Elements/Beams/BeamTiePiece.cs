@@ -12,13 +12,8 @@ using Brivelin.PrilaZo;
 using Brivelin.MeltaBex;
 
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Solids;
-using Brivelin.CyAEC.UndoRedo;
 
-using Brivelin.AECPlus.Machining;
-using Brivelin.AECPlus.Managers;
 using Brivelin.AECPlus.Elements.Common;
-using Brivelin.AECPlus.Elements.Areas;
 
 namespace Brivelin.AECPlus.Elements.Beams
 {

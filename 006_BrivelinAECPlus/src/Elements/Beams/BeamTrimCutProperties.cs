@@ -20,10 +20,7 @@ using Brivelin.CyNcStruct;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements;
 
-using Brivelin.CyGUI.Utilities;
 using Brivelin.CyNcStruct.CAM;
-using Brivelin.CyGUI.PageControls;
-using Brivelin.CyGUI.PageControls.NCM;
 
 namespace Brivelin.AECPlus.Elements.Beams
 {

@@ -1,7 +1,6 @@
 using System;
 using System.Runtime.Serialization;
 
-using Brivelin.CyCore.Dialog;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;

@@ -1,23 +1,14 @@
 using System;
 using System.Data;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Dialog;
-using Brivelin.CyGUI.Serialization;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CyMath.Solid;
-using Brivelin.PrilaZo.Undo;
 using Brivelin.PrilaZo;
 using Brivelin.CySolid;
-using Brivelin.CySolid.Sketch.Modifier;
-using Brivelin.CySolid.EntityData;
-using Brivelin.AECPlus.Elements.Generel;
 using Brivelin.AECPlus.Elements.Beams;
-using Brivelin.AECPlus.Helper;
 using Brivelin.MeltaBex;
 using Brivelin.AECPlus;
-using Brivelin.CySolid.FBX;
 using System.Runtime.Serialization;
 
 namespace Brivelin.AECPlus.Elements.Beams

@@ -10,8 +10,6 @@ namespace Brivelin.AECPlus.Elements.Common
 	using Brivelin.CyGUI.Controls;
 	using Brivelin.CyNcStruct;
 	using Brivelin.CyNcStruct.CAM;
-    using Brivelin.MeltaBex.Base;
-    using Brivelin.MeltaBex.View;
 	using Brivelin.CyMath;
 
 	using Brivelin.AECPlus.Elements.BeamTools;

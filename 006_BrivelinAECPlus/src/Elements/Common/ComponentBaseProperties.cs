@@ -5,11 +5,9 @@ using System.Runtime.Serialization;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Graphics3D;
-using Brivelin.CyCore.Contouring;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Guides;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.Undo;
 
 using Brivelin.CyMath;
 
@@ -21,18 +19,13 @@ using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Configuration;
 
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Assemblies;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Materials;
-using Brivelin.CyAEC.Schedules;
 
 using Brivelin.CySolid;
-using Brivelin.CySolid.CSG;
 
 using Brivelin.CyNcStruct;
-using Brivelin.CyNcStruct.Contouring;
-using Brivelin.CyNcStruct.Collections;
 
 namespace Brivelin.AECPlus.Elements.Common
 {

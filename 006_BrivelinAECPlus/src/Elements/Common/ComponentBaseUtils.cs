@@ -5,39 +5,22 @@ using Brivelin.PrilaZo.Collections;
 using Brivelin.PrilaZo.Configuration;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.IO;
-using Brivelin.CyCore.Loft;
-using Brivelin.CyCore.UI;
-using Brivelin.CyCore.BoolOP;
 using Brivelin.CyCore.Graphics3D;
 using Brivelin.CyCore.Collections;
 
 using Brivelin.MeltaBex;
-using Brivelin.MeltaBex.Materials;
 
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CyMath.Contouring2D;
-using Brivelin.CyMath.Degenerated;
 
 using Brivelin.CySolid;
-using Brivelin.CySolid.Arcs;
-using Brivelin.CySolid.Profiles;
 using Brivelin.CySolid.Collections;
-using Brivelin.CySolid.Abstract3D;
-using Brivelin.CySolid.SpatialBoolean.Utils;
-using Brivelin.CySolid.CSG;
 
-using Brivelin.CyNcStruct.Contouring;
-using Brivelin.CyNcStruct.Collections;
-using Brivelin.CyNcStruct.Framing;
-using Brivelin.CyNcStruct.Holes;
 
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Materials;
-using Brivelin.CyAEC.Schedules;
 using Brivelin.CyAEC.Collections;
 
 namespace  Brivelin.AECPlus.Elements.Common

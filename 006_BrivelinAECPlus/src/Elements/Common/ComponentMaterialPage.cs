@@ -4,8 +4,6 @@ using System.Drawing;
 using System.Windows.Forms;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Annotations;
-using Brivelin.CyCore.Viewport;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Graphics3D;
@@ -17,9 +15,6 @@ using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyMath;
 
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Bars;
-using Brivelin.CyGUI.Bars.UltraBars;
-using Brivelin.CyGUI.Input;
 
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Materials;

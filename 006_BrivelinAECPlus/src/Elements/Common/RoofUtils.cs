@@ -4,30 +4,17 @@ using System.Diagnostics;
 using System.Linq;
 using System.Windows.Forms;
 using Brivelin.AECPlus.Elements.Beams;
-using Brivelin.AECPlus.Elements.Layouts;
 using Brivelin.AECPlus.Elements.Roof;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyNcStruct;
 using Brivelin.CyAEC.Elements.Roof;
-using Brivelin.CyCore.Drawing;
 using Brivelin.CyCore;
 using Brivelin.PrilaZo;
 using Brivelin.CyCore.Collections;
 using Brivelin.AECPlus.Elements.Common;
-using Brivelin.AECPlus.GUI.Properties;
-using Brivelin.CyNcStruct.Publish;
 using Brivelin.AECPlus.Tools;
-using Brivelin.AECPlus.Controllers;
-using Brivelin.AECPlus.GUI;
 using Brivelin.CyGUI;
-using Brivelin.CyAEC.Elements.Geometriques;
-using Brivelin.AECPlus.Elements.Geometriques;
-using Brivelin.CyAEC.Databases;
-using Brivelin.CyAEC.Elements.Slabs;
-using Brivelin.AECPlus.Elements.Nomenclature;
 using Brivelin.MeltaBex;
-using Brivelin.MeltaBex.Scene;
-using Brivelin.CyCore.Cad;
 
 namespace Brivelin.AECPlus.Elements.Common
 {

@@ -1,27 +1,12 @@
 using System;
 using System.Collections.Generic;
-using Brivelin.AECPlus.Utilities;
 using Brivelin.AECPlus.Elements.Beams;
-using Brivelin.AECPlus.Elements.Columns;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyGUI.Controls.Progress;
-using Brivelin.CyGUI.Events;
-using Brivelin.CyNcStruct.Apertures;
-using Brivelin.CyNcStruct.Building;
-using Brivelin.CyNcStruct.Containers;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyNcStruct.MeshElements;
-using Brivelin.CyNcStruct.MeshGeometry;
-using Brivelin.CyNcStruct.ModelTree;
-using Brivelin.CyNcStruct.NcElements;
-using Brivelin.CyNcStruct.NcProfiles;
-using Brivelin.CyNcStruct.Solid;
-using Brivelin.CyNcStruct.Visu.Colors;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.AECPlus.Utilities.StandardInfo;
 
 namespace Brivelin.AECPlus.Elements.Common
 {

@@ -18,31 +18,19 @@ using Infragistics.Win;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Attributes;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyGUI.Commands;
 using Brivelin.CyMath;
 using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
 using Brivelin.CyMath.Collections;
-using Brivelin.CyMath.Interpolator;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CySolid.IntersectionContour;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
-using Brivelin.CyCore.Undo;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
-using Brivelin.AECPlus.CAM;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.PrilaZo.Units;
 using Brivelin.AECPlus.Elements.Common;
-using Brivelin.AECPlus.Elements.Plates;
-using Brivelin.GUI.Controls.ViewPort;
-using Brivelin.AECPlus.Elements.Beams.BeamFeatures;
-using Brivelin.AECPlus.Elements.Cutters;
-using Brivelin.AECPlus.Elements.Cutters.CuterProperties;
 
 namespace Brivelin.AECPlus.Elements.Panels
 {

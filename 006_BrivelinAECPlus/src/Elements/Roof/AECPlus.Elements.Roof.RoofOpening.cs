@@ -12,32 +12,17 @@ namespace Brivelin.AECPlus.Elements.Roof
     using Brivelin.MeltaBex.Public;
     using Brivelin.CyMath;
     using Brivelin.CyMath.Geo3D;
-    using Brivelin.CyMath.Util;
     using Brivelin.CyMath.Collections;
-    using Brivelin.CyMath.Physics;
     using Brivelin.CySolid;
-    using Brivelin.CyGUI.Common;
-    using Brivelin.CyGUI.Dialog.GeneralPages;
-    using Brivelin.CyGUI.Dialog;
     using Brivelin.CyGUI.Drawing;
     using Brivelin.CyCore;
     using Brivelin.CyCore.V2D;
-    using Brivelin.CyCore.Texture;
-    using Brivelin.CyCore.Attribute;
-    using Brivelin.CyCore.Section;
     using Brivelin.CyCore.Text;
-	using Brivelin.CyCore.CyDialog;
 	using Brivelin.PrilaZo;
-    using Brivelin.PrilaZo.Compression;
     using Brivelin.CyGUI.Base;
     using Brivelin.CyAEC;
     using Brivelin.CyAEC.Elements;
-    using Brivelin.CyAEC.Typology;
-    using Brivelin.CyAEC.Geo;
-    using Brivelin.CyAEC.Attribute;
 
-    using Brivelin.Localization;
-    using Brivelin.TextUtil;
     using Brivelin.AECPlus;
     using Brivelin.AECPlus.Elements.Common;
     #endregion

@@ -10,36 +10,16 @@ namespace Brivelin.AECPlus.Elements.Roof
     using Brivelin.MeltaBex.Public;
     using Brivelin.CyMath;
     using Brivelin.CyMath.Geo3D;
-    using Brivelin.CyMath.Util;
     using Brivelin.CyMath.Collections;
-    using Brivelin.CyMath.Physics;
     using Brivelin.CySolid;
     using Brivelin.CyCore;
     using Brivelin.CyCore.V2D;
-    using Brivelin.CyGUI.Dialog.GeneralPages;
-    using Brivelin.CyGUI.Dialog;
-    using Brivelin.CyGUI.Draw.Styles;
-    using Brivelin.CyGUI.Common;
     using Brivelin.CyGUI.Base;
-    using Brivelin.CyCore.Texture;
-    using Brivelin.CyCore.Attribute;
-    using Brivelin.CyCore.Section;
     using Brivelin.CyCore.Text;
-	using Brivelin.CyCore.CyDialog;
 	using Brivelin.PrilaZo;
     using Brivelin.AECPlus.Elements.Roof;
-    using Brivelin.AECPlus.Elements.Roof.SuperStructure;
-    using Brivelin.PrilaZo.Compression;
     using Brivelin.CyAEC;
-    using Brivelin.CyAEC.Texture;
-    using Brivelin.CyAEC.Attribute;
     using Brivelin.CyAEC.Elements;
-    using Brivelin.AECPlus.Elements.Roof.Roof3S;
-    using Brivelin.AECPlus.Elements.Roof.RoofFrame;
-    using Brivelin.AECPlus.Elements.Roof.RoofFrame.Dims;
-    using Brivelin.AECPlus.Elements.Classic;
-    using Brivelin.AECPlus.Elements.Doors;
-    using Brivelin.AECPlus.Elements.Windows;
     using Brivelin.AECPlus.Elements.Common;
 
     #endregion

@@ -10,36 +10,13 @@ namespace Brivelin.AECPlus.Elements.Roof
     using Brivelin.MeltaBex.Public;
     using Brivelin.CyMath;
     using Brivelin.CyMath.Geo3D;
-    using Brivelin.CyMath.Util;
-    using Brivelin.CyMath.Physics;
     using Brivelin.CySolid;
     using Brivelin.CyGUI.Base;
-    using Brivelin.CyGUI.Common;
     using Brivelin.CyCore;
     using Brivelin.CyCore.V2D;
-    using Brivelin.CyCore.Texture;
-    using Brivelin.CyCore.Attribute;
-    using Brivelin.CyCore.Section;
     using Brivelin.CyCore.Text;
-    using Brivelin.CyCore.CyDialog;
-    using Brivelin.CyNcStruct.Structs;
     using Brivelin.PrilaZo;
-    using Brivelin.PrilaZo.Compression;
-    using Brivelin.Localization;
-    using Brivelin.TextUtil;
     using Brivelin.CyAEC.Elements;
-    using Brivelin.CyAEC.Elements.Common;
-    using Brivelin.CyAEC.Geo;
-    using Brivelin.CyAEC.Texture;
-    using Brivelin.CyAEC.Database;
-    using Brivelin.CyAEC.TextProvider;
-    using Brivelin.CyAEC.Attribute;
-    using Brivelin.CyAEC.Section;
-    using Brivelin.CyAEC.Typology;
-    using Brivelin.CyAEC.Recipe.Structure;
-    using Brivelin.CyAEC.Recipe.Structure.Advice;
-    using Brivelin.CyAEC.Text;
-    using Brivelin.CyAEC.Labeling;
 
     using Brivelin.AECPlus.Elements.Common;
     #endregion

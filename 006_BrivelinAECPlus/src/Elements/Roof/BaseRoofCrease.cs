@@ -5,13 +5,11 @@ using System.Drawing;
 using System.Diagnostics;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Output;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Tools;
 using Brivelin.PrilaZo;
 
 using Brivelin.CyGUI;
-using Brivelin.CyGUI.ElementQuery;
 using Brivelin.CyGUI.Controls;
 using Brivelin.CySolid;
 using Brivelin.CyMath;
@@ -19,33 +17,19 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Collections;
 using Brivelin.MeltaBex;
-using Brivelin.MeltaBex.VisuControl;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyNcStruct.FileXml;
-using Brivelin.CyNcStruct.Dialog;
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Dialogs;
-using Brivelin.CyAEC.Panlib;
-using Brivelin.CyAEC.VisualisationControls;
 using Brivelin.CyAEC.Controls;
-using Brivelin.CyAEC.CutPlanes;
-using Brivelin.CyAEC.CutElements;
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyAEC.Materials;
-using Brivelin.CyAEC.Parameters;
-using Brivelin.CyAEC.CraftElements;
-using Brivelin.CyAEC.Structure;
-using Brivelin.CyAEC.Editor;
 
 using Brivelin.AECPlus.Elements.Common;
 using Brivelin.AECPlus.GeoTools;
-using Brivelin.AECPlus.Elements.Builders;
 using Brivelin.AECPlus.BatiRoof;
 using Brivelin.AECPlus.Elements.Beams;
-using Brivelin.AECPlus.Fittings;
 
 using GarmeZo;
 

@@ -8,14 +8,8 @@ using Brivelin.AECPlus.Elements.Common;
 using Brivelin.AECPlus.BatiRoof;
 using Brivelin.PrilaZo;
 using Brivelin.CyCore;
-using Brivelin.CyGUI.Annotation;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyAEC.Primitives;
-using Brivelin.CyAEC.Base.Materials;
-using Brivelin.CyAEC.Base.Primitives;
 using Brivelin.CyAEC.Elements;
-using Brivelin.MeltaBex.Base;
-using Brivelin.MeltaBex.Settings;
 using Brivelin.CyCore.UndoRedo;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
@@ -25,11 +19,8 @@ using Brivelin.CyCore.V2D;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.AECPlus.Tools;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyGUI.Panel.ExtPost;
 using Brivelin.CyCore.Tools;
 using Brivelin.CySolid;
-using UIX;
-using Brivelin.CyMath.Sets;
 using Brivelin.CyMath.Collections;
 
 namespace Brivelin.AECPlus.Elements.Roof {

@@ -3,22 +3,15 @@ using System;
 
 using Brivelin.PrilaZo;
 using Brivelin.CyCore;
-using Brivelin.CyAEC.Base.ObjectHandles;
 
-using Brivelin.CyAEC.Primitives;
-using Brivelin.CyAEC.Base.Materials;
-using Brivelin.CyAEC.Base.Primitives;
 using Brivelin.CyAEC.Elements;
 
-using Brivelin.MeltaBex.Base;
-using Brivelin.MeltaBex.Settings;
 using Brivelin.CyCore.UndoRedo;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CySolid;
 using Brivelin.CyNcStruct;
 using Brivelin.AECPlus.Elements.Common;
-using Brivelin.AECPlus.Base.Materials;
 using GarmeZo;
 using Brivelin.AECPlus.BatiRoof;
 using Brivelin.CyCore.Tools;

@@ -16,7 +16,6 @@ using Brivelin.CyGUI;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements.Roof;
-using Brivelin.CyAEC.External;
 using CC = Brivelin.CyCore.Collections;
 using GarmeZo;
 using BATIRoof = Brivelin.AECPlus.BatiRoof;

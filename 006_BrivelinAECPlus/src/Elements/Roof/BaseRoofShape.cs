@@ -16,16 +16,9 @@ using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyAEC.Materials;
 using Brivelin.CyAEC.Model;
-using Brivelin.CyAEC.Methods;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.AnnoObjects;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Core3D;
-using Brivelin.CyCore.Dialogs;
-using Brivelin.CyCore.Drawing;
-using Brivelin.CyCore.Interfaces;
-using Brivelin.CyCore.Local;
 using Brivelin.CyCore.UndoRedo;
 using Brivelin.CyCore.V2D;
  
@@ -41,13 +34,9 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
 
-using Brivelin.CyNcStruct.NcAttachments;
 using Brivelin.CyNcStruct.Solids;
-using Brivelin.CyNcStruct.Timber;
-using Brivelin.CyNcStruct.Timber.Parts;
 
 using Brivelin.CySolid;
-using Brivelin.CySolid.Attachments;
 using Brivelin.CySolid.Collections;
 
 using Brivelin.PrilaZo;
@@ -57,13 +46,9 @@ using Brivelin.MeltaBex;
 using Brivelin.AECPlus.BatiRoof;
 
 using GarmeZo;
-using Brivelin.AECPlus.Elements.Doors;
-using Brivelin.AECPlus.Elements.Reinforcing;
 using Brivelin.AECPlus.Elements.Common;
-using Brivelin.AECPlus.Elements.Walls;
 
 using Brivelin.AECPlus.Elements.Beams;
-using Brivelin.AECPlus.Elements.Roof.SurfaceMethods;
 #endregion
 
 namespace Brivelin.AECPlus.Elements.Roof

@@ -1,15 +1,12 @@
 using System;
 using System.Collections;
-using Brivelin.Common.Res;
 using Brivelin.AECPlus.Elements;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Attributes;
 using Brivelin.CyCore.Collections;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CyMath.Util;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;

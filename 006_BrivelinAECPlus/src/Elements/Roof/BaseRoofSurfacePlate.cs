@@ -17,7 +17,6 @@ using GarmeZo;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Materials;
 using Brivelin.AECPlus.Elements.Common;
-using Brivelin.MApp;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.AECPlus.BatiRoof;
 using A = Brivelin.MApp.Akim;

@@ -1,9 +1,7 @@
 using Brivelin.PrilaZo;
 using Brivelin.CyCore;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyNcStruct.Collections;
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Building;
 using Brivelin.CyAEC.Elements;
 using Brivelin.AECPlus;
 

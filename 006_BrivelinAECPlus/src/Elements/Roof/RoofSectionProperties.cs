@@ -2,7 +2,6 @@ using System;
 using System.Runtime.Serialization;
 
 using Brivelin;
-using Brivelin.Plugin;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;

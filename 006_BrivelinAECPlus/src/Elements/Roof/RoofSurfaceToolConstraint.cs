@@ -7,7 +7,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 
-using Brivelin.CyNcStruct.Elements;
 
 using Brivelin.AECPlus.Elements.Beams;
 

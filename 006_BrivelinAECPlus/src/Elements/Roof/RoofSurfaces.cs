@@ -1,17 +1,12 @@
 using System;
 using GarmeZo;
-using Brivelin.AECPlus.Elements.Documents;
 using Brivelin.AECPlus.GeoTools;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Elements.Documents;
-using Brivelin.CyAEC.Elements.GlassArt;
-using Brivelin.CyAEC.Elements.Panels;
 using Brivelin.AECPlus.Elements.Panels;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyMath.Geo3D;
-using BrivelinAEC.Elements.Solids;
 using System.Runtime.Serialization;
 using Brivelin.CyMath;
 

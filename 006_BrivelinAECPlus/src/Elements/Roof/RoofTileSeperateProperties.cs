@@ -4,17 +4,14 @@ using System.Runtime.Serialization;
 using System.Diagnostics;
     
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Methods;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Adm;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CySolid;
 using Brivelin.MeltaBex;
-using Brivelin.MeltaBex.Misc;
 
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo.Configuration;
@@ -22,7 +19,6 @@ using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyAEC.Elements.Roof;
 
 using GarmeZo;
-using batiUtils;
 
 namespace Brivelin.AECPlus.Elements.Roof
 {

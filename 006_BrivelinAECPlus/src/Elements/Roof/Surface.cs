@@ -3,13 +3,11 @@ using GarmeZo;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CyMath.Sets;
 using Brivelin.CyNcStruct;
 using Brivelin.CyCore;
 using Brivelin.PrilaZo;
 using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
-using Brivelin.AECPlus.Roof;
 using Brivelin.CyMath.Collections;
 using Brivelin.AECPlus.BatiRoof;
 

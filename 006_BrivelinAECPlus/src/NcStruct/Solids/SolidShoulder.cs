@@ -7,9 +7,7 @@ using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.CyNcStruct.Solids;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Optimize;
 using Brivelin.CySolid;
-using Brivelin.CyNcStruct.App;
 using Brivelin.CyAEC;
 
 namespace Brivelin.AECPlus.NcStruct.Solids

@@ -4,11 +4,9 @@ using System.Runtime.Serialization.Formatters.Binary;
 using System.Windows.Forms;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyNcStruct.App;
 using Brivelin.CyNcStruct.Solids;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Optimize;
 using Brivelin.CySolid;
 using Brivelin.CyAEC;
 

@@ -4,14 +4,10 @@ using System.Runtime.Serialization.Formatters.Binary;
 using System.Windows.Forms;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyNcStruct.App;
 using Brivelin.CyNcStruct.Solids;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Spline;
-using Brivelin.CyMath.Optimize;
 using Brivelin.CySolid;
-using Brivelin.MeltaBex.DataSection;
 using Brivelin.CyAEC;
 
 namespace Brivelin.AECPlus.NcStruct.Solids

@@ -9,8 +9,6 @@ using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyCore.CsgNew;
-using Brivelin.CyCore.Snapping.Snappers;
 using Brivelin.PrilaZo;
 using DortaRo.Elements;
 using DortaRo.Elements.BarElements;

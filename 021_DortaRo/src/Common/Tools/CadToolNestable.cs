@@ -9,14 +9,11 @@ namespace DortaRo.Common.Tools
   using Brivelin.CyMath;
   using Brivelin.CyMath.Geo3D;
   using Brivelin.CyMath.Collections;
-  using Brivelin.CyMath.Surfaces;
-  using Brivelin.CyMath.Shp3;
   using Brivelin.CyNcStruct;
   using Brivelin.CyNcStruct.CAM;
   using Brivelin.CyNcStruct.Lib3D;
   using Brivelin.PrilaZo;
   using Brivelin.CyCore;
-  using Brivelin.CyCore.BoundingBox;
   using Brivelin.CyCore.Tools;
   using Brivelin.CyCore.Collections;
   using Brivelin.CyCore.Guides;

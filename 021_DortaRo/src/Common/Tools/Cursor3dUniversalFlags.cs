@@ -1,6 +1,5 @@
 using System;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Data;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.MeltaBex;

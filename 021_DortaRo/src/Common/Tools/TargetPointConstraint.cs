@@ -1,14 +1,12 @@
 namespace DortaRo.Common.Tools
 {
   using System.Windows.Forms;
-  using Brivelin.CyMath.Surfaces;
   using Brivelin.CyCore;
   using Brivelin.CyCore.Tools;
   using Brivelin.CyCore.Cursors;
   using Brivelin.CyMath;
   using Brivelin.CyMath.Collections;
   using Brivelin.CyMath.Geo3D;
-  using Brivelin.CyMath.Shp3;
   using Brivelin.PrilaZo;
 
   /// <summary>

@@ -9,7 +9,6 @@ using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Solids;
-using Brivelin.AEC;
 using Brivelin.AECPlus;
 using Brivelin.CyAEC.Elements;
 using Brivelin.AECPlus.Elements.Common;
@@ -23,7 +22,6 @@ using System.Drawing.Drawing2D;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CySolid.Collections;
-using Brivelin.PrilaZo.ComponentModel;
 using Brivelin.CyCore.Collections;
 
 

@@ -16,8 +16,6 @@ namespace DortaRo.Elements.BarElements
   using Brivelin.CyMath.Collections;
   using Brivelin.CyNcStruct;
   using Brivelin.CyNcStruct.CAM;
-  using Brivelin.CyNcStruct.NcKernel;
-  using Brivelin.CySolid.Primitives;
   using Brivelin.PrilaZo;
 
   using DortaRo.Common;

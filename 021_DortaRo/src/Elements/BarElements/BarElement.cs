@@ -2,16 +2,13 @@ using System;
 using System.Windows.Forms;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Data;
 using Brivelin.CyGUI;
 using Brivelin.CyMath;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
-using Brivelin.MeltaBex.PropertyPage;
 using Brivelin.CySolid;
 using Brivelin.CyNcStruct;
 
-using Brivelin.CyCore.Visu;
 using Brivelin.AECPlus.Elements.Common;
 
 namespace DortaRo.Elements.BarElements

@@ -6,11 +6,9 @@ using Brivelin.CyCore.Tools;
 using Brivelin.CyAEC;
 using Brivelin.CyNcStruct;
 using Brivelin.CyMath;
-using Brivelin.CyMath.Display;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI;
 using DortaRo.Common.Tools;
-using DortaRo.Common.Dialogs;
 using DortaRo.Elements.BarElements;
 
 namespace DortaRo.Elements.BarTools

@@ -1,16 +1,12 @@
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Commands;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
-using Brivelin.CyMaObject;
-using Brivelin.CyMaObject.Tools;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyNcStruct.Model3D.PolyForms;
 using System;
 using System.Windows.Forms;
 using DortaRo.Common.Tools;

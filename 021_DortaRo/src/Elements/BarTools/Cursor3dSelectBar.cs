@@ -8,18 +8,14 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.HiddenLine;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Public;
 using Brivelin.CyCore.Tools;
 using Brivelin.CySolid;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyGui;
-using Brivelin.CyGui.Tools.Guis;
 using DortaRo.Elements.BarElements;
 using DortaRo.Common.Tools;
-using DortaRo.Common.Nodes;
 using DortaRo.Common;
 
 

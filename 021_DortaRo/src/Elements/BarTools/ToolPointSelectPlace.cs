@@ -1,14 +1,12 @@
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Data;
 using Brivelin.CyGUI.Controls;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath;
 using DortaRo.Elements;
-using DortaRo.Utilities;
 using Brivelin.AECPlus.Elements.Common;
 using Brivelin.CySolid;
 

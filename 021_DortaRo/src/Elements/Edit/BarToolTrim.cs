@@ -11,9 +11,6 @@ using Brivelin.CyNcStruct;
 using DortaRo.Common.Tools;
 using DortaRo.Elements.BarElements;
 using DortaRo.Elements.BarTools;
-using DortaRo.Elements.Data;
-using DortaRo.Elements.Dialogs;
-using DortaRo.Elements.Properties;
 
 namespace DortaRo.Elements.Edit
 {

@@ -4,20 +4,14 @@ using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
-using Brivelin.CyMath.Display;
 using Brivelin.CyGUI;
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Analysis;
 using Brivelin.PrilaZo;
-using Brivelin.CyTek;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using DortaRo.Common.Tools;
-using DortaRo.Common.Dialogs;
-using DortaRo.Elements.SheetMetalParts;
 using DortaRo.Elements.BarElements;
 using DortaRo.Elements.BarTools;
-using DortaRo.Elements.PanelElements;
 using CyDebug = Brivelin.PrilaZo.Debug;
 
 namespace DortaRo.Elements.Edit

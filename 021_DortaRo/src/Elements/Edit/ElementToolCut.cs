@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Analysis;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Tools;
@@ -11,7 +10,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.PrilaZo;
 using DortaRo.Common.Tools;
-using DortaRo.Common.Dialogs;
 using DortaRo.Elements.BarElements;
 using DortaRo.Elements.BarTools;
 using CyDebug=Brivelin.PrilaZo.Debug;

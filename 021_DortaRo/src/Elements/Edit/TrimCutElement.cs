@@ -10,7 +10,6 @@ using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
-using Brivelin.CyMath.Display;
 using Brivelin.PrilaZo;
 using DortaRo.Common.Tools;
 using DortaRo.Elements.BarElements;

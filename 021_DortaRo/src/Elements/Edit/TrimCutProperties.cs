@@ -3,23 +3,17 @@ using System.Collections.Generic;
 using Brivelin.CyCore;
 using Brivelin.CyAEC;
 using Brivelin.CyGUI;
-using Brivelin.CyAEC.Analysis;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.PrilaZo;
-using Brivelin.CyTek;
-using Brivelin.CyTek.DialogPageProviders;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyTek.Serialization;
 using Brivelin.CyCore.Serialization;
-using Brivelin.CyAEC.Serialization;
 using DortaRo.Common.Tools;
 using DortaRo.Elements.BarElements;
 using DortaRo.Elements.BarTools;
-using DortaRo.Elements.SheetMetalParts; 
 
 namespace DortaRo.Elements.Edit
 {

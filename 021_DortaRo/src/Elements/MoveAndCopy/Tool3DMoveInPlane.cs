@@ -2,10 +2,8 @@ using System;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyGUI.Dialogs;
 using Brivelin.CyMath;
 using Brivelin.PrilaZo;
-using DortaRo.Elements.Foils;
 
 namespace DortaRo.Elements.MoveAndCopy
 {

@@ -1,13 +1,10 @@
 using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Primitives;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyGUI.Dialogs;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using DortaRo.Common.Tools;
-using DortaRo.Elements.Foils;
 
 namespace DortaRo.Elements.MoveAndCopy
 {

@@ -11,17 +11,11 @@ using Brivelin.CyMath;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
-using Brivelin.MeltaBex.Interface;
 using Brivelin.MeltaBex.Geometry;
-using Brivelin.MeltaBex.Base;
 using Brivelin.PrilaZo;
-using Brivelin.CyGUI.RenderView;
 
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Rooms;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Elements.Base;
-using Brivelin.CyAEC.Elements.StandardBuildingElements;
 using Brivelin.AECPlus;
 using DortaRo.Elements.BarElements;
 using DortaRo.Elements.BarTools;

@@ -10,14 +10,10 @@ using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
 
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Rooms;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Elements.Base;
-using Brivelin.CyAEC.Elements.StandardBuildingElements;
 using Brivelin.AECPlus;
 using DortaRo.Elements;
 using DortaRo.Elements.Edit;
-using Brivelin.MeltaBex.Base;
 using Brivelin.MeltaBex.Geometry;
 using Brivelin.MeltaBex;
 using DortaRo.Elements.BarTools;

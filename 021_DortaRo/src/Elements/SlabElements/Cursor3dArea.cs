@@ -7,7 +7,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
-using Brivelin.MeltaBex.Visualizer;
 using Brivelin.PrilaZo;
 
 using DortaRo.Common.Tools;

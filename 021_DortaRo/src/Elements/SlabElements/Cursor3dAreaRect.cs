@@ -2,10 +2,8 @@ using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.MeltaBex;
-using Brivelin.MeltaBex.Static;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyAEC.Elements;
-using Brivelin.AECPlus.Constructions.Slabs;
 
 namespace DortaRo.Elements.SlabElements
 {

@@ -11,7 +11,6 @@ using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
 using DortaRo.Common.Tools;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.MeltaBex.Rendering;
 
 namespace DortaRo.Elements.SlabElements
 {

@@ -3,10 +3,8 @@ using System.Collections;
 using System.Drawing;
 using System.Runtime.Serialization;
 using Brivelin.AECPlus;
-using Brivelin.AECPlus.Common;
 using Brivelin.AECPlus.Elements;
 using Brivelin.AECPlus.Elements.Common;
-using Brivelin.AECPlus.Materials;
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Elements;
@@ -27,7 +25,6 @@ using Brivelin.CySolid.Collections;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
-using Brivelin.MeltaBex.Rendering;
 using DortaRo.Common.Tools;
 
 namespace DortaRo.Elements.SlabElements

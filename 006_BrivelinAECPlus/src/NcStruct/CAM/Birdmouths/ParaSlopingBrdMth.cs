@@ -2,9 +2,6 @@ using System;
 using Brivelin.CyMath;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
-using Brivelin.CyNcStruct.CAM.Dimensions;
-using Brivelin.CyNcStruct.CAM.Faces;
-using Brivelin.CyNcStruct.Pages;
 using Brivelin.CyNcStruct.Solids;
 using Brivelin.PrilaZo;
 

@@ -2,7 +2,6 @@ using System.Windows.Forms;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyNcStruct.CadParas;
 using Brivelin.AECPlus.NcStruct.Solids;
 using static Brivelin.AECPlus.A;
 

@@ -2,8 +2,6 @@ using System.Windows.Forms;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.CyNcStruct.CAM;
-using Brivelin.CyNcStruct.GUI.CAM;
-using Brivelin.CyNcStruct.InteractionLib;
 using Brivelin.AECPlus;
 using Brivelin.AECPlus.Elements.Beams;
 using Infragistics.Win.UltraWinEditors;

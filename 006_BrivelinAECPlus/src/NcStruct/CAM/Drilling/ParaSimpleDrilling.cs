@@ -2,10 +2,8 @@ using System.Windows.Forms;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyNcStruct.CadParas;
 
 using Brivelin.AECPlus.NcStruct.Solids;
-using Brivelin.MathLib;
 
 using static Brivelin.AECPlus.A;
 

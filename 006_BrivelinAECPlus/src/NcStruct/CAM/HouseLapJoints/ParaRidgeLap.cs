@@ -2,7 +2,6 @@ using System;
 using System.Windows.Forms;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
-using Brivelin.CyNcStruct.CadParas;
 using Brivelin.CyNcStruct.Solids;
 using static Brivelin.AECPlus.A;
 

@@ -1,7 +1,6 @@
 using System.Windows.Forms;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
-using Brivelin.CyNcStruct.CadParas;
 using Brivelin.CyNcStruct.Solids;
 using static Brivelin.AECPlus.A;
 

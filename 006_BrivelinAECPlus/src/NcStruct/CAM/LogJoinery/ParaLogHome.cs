@@ -3,7 +3,6 @@ using Brivelin.CyCore;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyNcStruct.Solids;
-using Brivelin.CyNcStruct.Movements;
 
 namespace Brivelin.AECPlus.NcStruct.CAM.LogJoinery
 {

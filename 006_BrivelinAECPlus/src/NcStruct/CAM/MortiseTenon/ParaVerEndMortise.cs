@@ -2,7 +2,6 @@ using System;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyNcStruct.Solids;
-using Brivelin.CyNcStruct.Movements;
 using Brivelin.AECPlus.NcStruct.Solids;
 
 

@@ -1,7 +1,6 @@
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyNcStruct.Solids;
-using Brivelin.CyNcStruct.Movements;
 using Brivelin.AECPlus.NcStruct.Solids;
 
 namespace Brivelin.AECPlus.NcStruct.CAM.MortiseTenon

@@ -1,9 +1,7 @@
 using Brivelin.CyCore;
-using Brivelin.CyCore.C3dMath;
 using Brivelin.CyMath;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
-using Brivelin.CyNcStruct.CAM.Scripts;
 
 namespace Brivelin.AECPlus.NcStruct.CAM.ScarfJointSimpleScarf
 {

@@ -4,7 +4,6 @@ using Brivelin.CyCore;
 using Brivelin.CyMath;
 using Brivelin.CySolid;
 using Brivelin.CyNcStruct;
-using Brivelin.CyNcStruct.GEO;
 
 using Brivelin.CyNcStruct.Solids;
 using Brivelin.CyNcStruct.CAM;

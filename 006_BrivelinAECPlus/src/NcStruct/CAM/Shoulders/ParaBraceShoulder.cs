@@ -2,7 +2,6 @@ using System;
 using System.Windows.Forms;
 using Brivelin.CyMath;
 using Brivelin.CySolid;
-using Brivelin.CyNcStruct.App;
 
 namespace Brivelin.AECPlus.NcStruct.CAM.Shoulders
 {
