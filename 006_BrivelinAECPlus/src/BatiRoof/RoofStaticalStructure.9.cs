@@ -20,6 +20,7 @@ using Brivelin.CySolid.Collections;
 using Brivelin.CySolid;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.Roof;
+using Brivelin.AECPlus.Elements.Roof.C00.RoofComponents;
 using GarmeZo;
 using GarmeZo.C01;
 

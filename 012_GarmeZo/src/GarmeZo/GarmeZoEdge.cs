@@ -12,6 +12,17 @@ namespace GarmeZo
   /// </summary>
   public class GarmeZoEdgeInfo
   {
+    /// <summary>
+    /// Edge types (TypeID): S1S1 eaves, S1S2 and S1S5 the upper edges, S1S4 verge, S1S6 and
+    /// EDGETEMPLATEID the edges that meet another roof surface (the callers test 6 and 7 together).
+    /// </summary>
+    public const int S1S1 = 1;
+    public const int S1S2 = 2;
+    public const int S1S4 = 4;
+    public const int S1S5 = 5;
+    public const int S1S6 = 6;
+    public const int EDGETEMPLATEID = 7;
+
     public GarmeZoEdgeInfo(GarmeZoSurface parent, int typ)
     {
       Init();
@@ -47,11 +58,9 @@ namespace GarmeZo
       set { isActive = value; }
     }
 
-    /// <summary>
-    /// Write-only; nothing in this class reads the neighbour edge back.
-    /// </summary>
     public GarmeZoEdge NeighbourEdge
     {
+      get { return (neighbourEdge); }
       set { neighbourEdge = value; }
     }
 
@@ -98,6 +107,8 @@ namespace GarmeZo
     public GarmeZoEdge(double x, double y, double z, object t)
       : base(x, y, z, t)
     {
+      // Callers hand the edge info in as the tag and read it back through Info.
+      this.info = t as GarmeZoEdgeInfo;
     }
 
     /// <summary>

@@ -14,7 +14,7 @@ namespace GarmeZo
   // Ein Dach-Querschnitt, dsse sind die einzelnen module fr den Polygonverlauf.
 
 
-  public class GarmeZoSection
+  public partial class GarmeZoSection
     : IDisposable
   {
     // Deklarationen Felder

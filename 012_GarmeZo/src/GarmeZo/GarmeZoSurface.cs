@@ -9,7 +9,7 @@ using Brivelin.CyMath.Collections;
 namespace GarmeZo
 {
   [DefaultMember("Item")]
-  public class GarmeZoSurface
+  public partial class GarmeZoSurface
     : C1Poly3W
   {
     /// <summary>
