@@ -34,6 +34,7 @@ internal class ResourceStrings
  /// </summary>
  internal static String Get(int offset)
  {
+  if(ResourceStrings.Data==null) return "#"+offset;
   int length=0;
 
   if((ResourceStrings.Data[offset]&128)==0)
