@@ -32,6 +32,7 @@ using Brivelin.AECPlus.BatiRoof;
 using Brivelin.AECPlus.Elements.Beams;
 
 using GarmeZo;
+using SL = A.SL;
 
 namespace Brivelin.AECPlus.Elements.Roof
 {

@@ -24,6 +24,7 @@ using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.Common;
 using Brivelin.AECPlus.GeoTools;
 using Brivelin.CyMath.Geo3D;
+using SL = A.SL;
 
 namespace Brivelin.AECPlus.Elements.Roof
 {

@@ -5,7 +5,7 @@ using Brivelin.CyNcStruct.Lib3D;
 
 using Brivelin.AECPlus.NcStruct.Solids;
 
-using static Brivelin.AECPlus.A;
+using SL = A.SL;
 
 namespace Brivelin.AECPlus.NcStruct.CAM.Drilling
 {

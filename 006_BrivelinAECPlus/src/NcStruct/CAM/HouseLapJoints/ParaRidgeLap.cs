@@ -3,7 +3,7 @@ using System.Windows.Forms;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyNcStruct.Solids;
-using static Brivelin.AECPlus.A;
+using SL = A.SL;
 
 namespace Brivelin.AECPlus.NcStruct.CAM.HouseLapJoints
 {

@@ -3,6 +3,7 @@ using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyNcStruct.Solids;
 using Brivelin.AECPlus.NcStruct.Solids;
 using Brivelin.AECPlus.Elements.Beams;
+using SL = A.SL;
 
 
 namespace Brivelin.AECPlus.NcStruct.CAM.Marking

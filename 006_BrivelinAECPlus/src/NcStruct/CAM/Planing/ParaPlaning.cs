@@ -1,6 +1,7 @@
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyNcStruct.Solids;
+using SL = A.SL;
 
 
 namespace Brivelin.AECPlus.NcStruct.CAM.Planing

@@ -4,6 +4,7 @@ using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyNcStruct.Solids;
 using Brivelin.AECPlus.NcStruct.Solids;//SolidZylinder
+using SL = A.SL;
 
 namespace Brivelin.AECPlus.NcStruct.CAM.Profile
 {
