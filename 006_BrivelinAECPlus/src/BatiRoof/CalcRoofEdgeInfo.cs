@@ -242,7 +242,7 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                 // Any failure aborts the whole run with false; the edges that were already
                 // processed keep their partial results.
-                Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return false;
             }
         }
@@ -443,7 +443,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return null;
             }
         }
@@ -511,7 +511,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return false;
             }
         }

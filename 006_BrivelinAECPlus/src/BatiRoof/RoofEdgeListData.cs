@@ -86,7 +86,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch(Exception ex)
             {
-                this.Log(  ex.StackTrace, LoggingType.BugFix );
+                this.Log(  ex.StackTrace, LoggingType.Debug );
                 // Exceptions are logged and reported only through the false return.
                 return false;
             }

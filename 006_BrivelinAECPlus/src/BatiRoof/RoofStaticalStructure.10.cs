@@ -64,7 +64,7 @@ namespace Brivelin.AECPlus.BatiRoof
    
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
    }
   }
   //---------------------------------------------------------------------------
@@ -104,7 +104,7 @@ namespace Brivelin.AECPlus.BatiRoof
    }
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
    }
   }
   //---------------------------------------------------------------------------
@@ -223,7 +223,7 @@ namespace Brivelin.AECPlus.BatiRoof
     ia.Add(beam);
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
    }
   }
   //---------------------------------------------------------------------------
@@ -288,7 +288,7 @@ namespace Brivelin.AECPlus.BatiRoof
    return true;
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
     return false;
    }
   }
@@ -366,7 +366,7 @@ namespace Brivelin.AECPlus.BatiRoof
    AECEvents.FireOnPlaceCnc(this, eventAndPara);
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
    }
   }
   //---------------------------------------------------------------------------
@@ -409,7 +409,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
    }
   }
   //---------------------------------------------------------------------------
@@ -503,7 +503,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
     return false;
    }
   }
@@ -576,7 +576,7 @@ namespace Brivelin.AECPlus.BatiRoof
    return true;
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
     return false;
    }
   }

@@ -16,6 +16,7 @@ namespace Brivelin.AECPlus.BatiRoof
     using Brivelin.PrilaZo;
     using System;
     using System.Diagnostics;
+    using ResourceHelper = Brivelin.AECPlus.ResourceHelper;
 
     public partial class RoofStaticalStructure
     {

@@ -20,6 +20,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
 	using GarmeZo;
     using Brivelin.AECPlus.Elements.Roof;
+    using ResourceHelper = Brivelin.AECPlus.ResourceHelper;
 
 	public partial class RoofStaticalStructure
 	{
@@ -282,7 +283,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			}
 			catch (Exception exception)
 			{
-				Logging.Log(this, exception.StackTrace, LoggingType.kl);
+				Logging.Log(this, exception.StackTrace, LoggingType.ExceptionCaught);
 				rayXYZ3 = null;
 			}
 			return rayXYZ3;
@@ -342,7 +343,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			}
 			catch (Exception exception)
 			{
-				Logging.Log(this, exception.StackTrace, LoggingType.kl);
+				Logging.Log(this, exception.StackTrace, LoggingType.ExceptionCaught);
 				flag2 = false;
 			}
 			return flag2;
@@ -433,7 +434,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			}
 			catch (Exception exception)
 			{
-				Logging.Log(this, exception.StackTrace, LoggingType.kl);
+				Logging.Log(this, exception.StackTrace, LoggingType.ExceptionCaught);
 				count = false;
 			}
 			return count;
@@ -691,7 +692,7 @@ namespace Brivelin.AECPlus.BatiRoof
 													}
 													catch (Exception exception)
 													{
-														Logging.Log(this, exception.StackTrace, LoggingType.kl);
+														Logging.Log(this, exception.StackTrace, LoggingType.ExceptionCaught);
 													}
 													break;
 												}
@@ -741,7 +742,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			}
 			catch (Exception exception)
 			{
-				Logging.Log(this, exception.StackTrace, LoggingType.kl);
+				Logging.Log(this, exception.StackTrace, LoggingType.ExceptionCaught);
 				flag = false;
 			}
 			return flag;

@@ -119,7 +119,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			}
 			catch (Exception ex)
 			{
-				this.Log( ex.StackTrace, LoggingType.BugFix );
+				this.Log( ex.StackTrace, LoggingType.Debug );
 			}            
         }
         

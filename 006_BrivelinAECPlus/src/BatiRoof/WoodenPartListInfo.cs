@@ -141,7 +141,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
                 return null;
             }
 
@@ -175,7 +175,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch(Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
             }
         }
 
@@ -275,7 +275,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
             }
         }
 
@@ -300,7 +300,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
             }
         }
 
@@ -334,7 +334,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
             }
 
 

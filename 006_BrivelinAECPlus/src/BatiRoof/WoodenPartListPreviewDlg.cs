@@ -254,7 +254,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
             }
         }
 

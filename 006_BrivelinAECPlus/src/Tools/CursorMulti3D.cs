@@ -283,7 +283,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawEdgeAndPlumbEdge()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
 
@@ -714,7 +714,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawPrimitivesInto3DFaces()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
 
@@ -851,7 +851,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawPrimitivesIntoLine3WithTag()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
 
@@ -1018,7 +1018,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawSurfaceUnderCursor()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
                 visuObjHitPoint.ClearGeometry();
             }
         }
@@ -1073,7 +1073,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawEdgeAndPlumbEdge()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
         /// <summary>
@@ -1174,7 +1174,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(null, "CursorMulti3D.SurfaceUnderCursor()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
                 return null;
             }
         }
@@ -1238,7 +1238,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawEdgeAndPlumbEdge()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
 
@@ -1318,7 +1318,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawEdgeAndParaEdge()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
 
@@ -1408,7 +1408,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawEdgeAndPlumbEdge()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
 
@@ -1536,7 +1536,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawPrimitivesIntoPolyline()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
 

@@ -44,7 +44,7 @@ namespace Brivelin.AECPlus.Tools
 	            return Result.Free;
             }        
     	
-            return Result.Continue;
+            return Result.GoOn;
 	       
         }
         public override void SetStatusbarText()

@@ -116,7 +116,7 @@ namespace AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(re0, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(re0, ex.StackTrace, LoggingType.Fatal);
                 return false;
             }
         }
@@ -141,7 +141,7 @@ namespace AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(null, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(null, ex.StackTrace, LoggingType.Fatal);
                 return null;
             }
         }
@@ -153,7 +153,7 @@ namespace AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(pNcNode, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(pNcNode, ex.StackTrace, LoggingType.Fatal);
                 return null;
             }
         }
@@ -178,7 +178,7 @@ namespace AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(pNcNode, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(pNcNode, ex.StackTrace, LoggingType.Fatal);
                 return false;
             }
         }

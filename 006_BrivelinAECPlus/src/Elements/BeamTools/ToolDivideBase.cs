@@ -576,7 +576,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                     }
                     ResetTool();
                 }
-                return Tool.Result.Continue;
+                return Tool.Result.GoOn;
             }
             catch (Exception e)
             {

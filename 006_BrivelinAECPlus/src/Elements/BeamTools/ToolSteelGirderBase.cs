@@ -195,7 +195,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
             Referenceplane = null;
             RefEdge = null;
 
-            return Tool.Result.Continue;
+            return Tool.Result.GoOn;
         }
     }
 }

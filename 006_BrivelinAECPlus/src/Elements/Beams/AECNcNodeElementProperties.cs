@@ -16,6 +16,7 @@ namespace Brivelin.AECPlus.Elements.Beams
   using Brivelin.PrilaZo.Configuration;
 
   using Brivelin.AECPlus.Elements.Common;
+  using ResourceHelper = Brivelin.AECPlus.ResourceHelper;
 
   [Serializable]
   public abstract class AECNcNodeElementProperties : ComponentBaseProperties, ICyDialogDefaultsProvider, ICloneable, ICyDialogPreviewProvider, ISerializable

@@ -189,7 +189,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
             }
         }
 
@@ -285,7 +285,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
             }
         }
 
@@ -307,7 +307,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
             }
         }
 
@@ -367,7 +367,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
             }
         }
 
@@ -451,7 +451,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
             }
             base.UpdateModified(eventArgs);
@@ -507,7 +507,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
             }
         }
@@ -528,7 +528,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
                 return null;
             }
@@ -566,7 +566,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
                 return new List<AECElement>();
             }
@@ -675,7 +675,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
             }
         }
 

@@ -378,7 +378,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
                     return 0;
                 }
@@ -391,7 +391,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
                 }
             }
         }
@@ -406,7 +406,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
                     return 0;
                 }
@@ -419,7 +419,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
                 }
             }
         }
@@ -434,7 +434,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
                     return 0;
                 }
@@ -447,7 +447,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
                 }
             }
         }
@@ -465,7 +465,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
                     return "";
                 }
@@ -478,7 +478,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
                 }
             }
         }
@@ -491,7 +491,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled); ;
+                Logging.Log(this, e.StackTrace, LoggingType.Debug); ;
             }
         }
 
@@ -507,7 +507,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
                 return true;
             }

@@ -231,7 +231,7 @@ namespace Brivelin.AECPlus.Elements.Beams
       }
       catch (Exception ex)
       {
-        Logging.Log(this, ex.StackTrace, LoggingType.eError);
+        Logging.Log(this, ex.StackTrace, LoggingType.Error);
       }
     }
 
@@ -325,7 +325,7 @@ namespace Brivelin.AECPlus.Elements.Beams
       }
       catch (Exception ex)
       {
-        Logging.Log(this, ex.StackTrace, LoggingType.eError);
+        Logging.Log(this, ex.StackTrace, LoggingType.Error);
       }
     }
     #endregion

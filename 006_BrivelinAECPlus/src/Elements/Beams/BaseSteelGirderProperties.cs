@@ -14,6 +14,7 @@ namespace Brivelin.AECPlus.Elements.Beams
     using Brivelin.PrilaZo.Configuration;
     using Brivelin.Preview;
     using System.Runtime.Serialization;
+    using ResourceHelper = Brivelin.AECPlus.ResourceHelper;
 
     /// <summary>
     /// Property set for a steel girder: profile series, size, width and height of the section, and

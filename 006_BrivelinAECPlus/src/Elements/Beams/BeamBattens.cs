@@ -103,7 +103,7 @@ namespace Brivelin.AECPlus.Elements.Beams
       }
       catch (Exception ex)
       {
-        Logging.Log(null, ex.StackTrace, LoggingType.eError);
+        Logging.Log(null, ex.StackTrace, LoggingType.Error);
       }
     }
 
@@ -423,7 +423,7 @@ namespace Brivelin.AECPlus.Elements.Beams
       }
       catch (Exception ex)
       {
-        Logging.Log(this, ex.StackTrace, LoggingType.eError);
+        Logging.Log(this, ex.StackTrace, LoggingType.Error);
       }
     }
 

@@ -173,7 +173,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return (false);
             }
         }
@@ -222,7 +222,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return (false);
             }
         }
@@ -271,7 +271,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception ex)
                 {
-                    Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                    Logging.Log(this, ex.StackTrace, LoggingType.Error);
                     return false;
                 }
             }
@@ -285,7 +285,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception ex)
                 {
-                    Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                    Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 }
             }
         }
@@ -312,7 +312,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception ex)
                 {
-                    Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                    Logging.Log(this, ex.StackTrace, LoggingType.Error);
                     return 0;
                 }
             }
@@ -324,7 +324,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception ex)
                 {
-                    Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                    Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 }
             }
         }

@@ -223,7 +223,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(null, e.StackTrace, LoggingType.eError);
+                Logging.Log(null, e.StackTrace, LoggingType.Error);
                 return null;
             }
         }
@@ -266,7 +266,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(null, e.StackTrace, LoggingType.eError);
+                Logging.Log(null, e.StackTrace, LoggingType.Error);
                 return null;
             }
         }
@@ -376,7 +376,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(null, e.StackTrace, LoggingType.eError);
+                Logging.Log(null, e.StackTrace, LoggingType.Error);
                 return null;
             }
         }
@@ -476,7 +476,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(null, e.StackTrace, LoggingType.eError);
+                Logging.Log(null, e.StackTrace, LoggingType.Error);
                 return null;
             }
         }
@@ -506,7 +506,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(null, e.StackTrace, LoggingType.eError);
+                Logging.Log(null, e.StackTrace, LoggingType.Error);
                 return null;
             }
         }
@@ -593,7 +593,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(null, e.StackTrace, LoggingType.eError);
+                Logging.Log(null, e.StackTrace, LoggingType.Error);
                 return false;
             }
         }
@@ -647,7 +647,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(null, e.StackTrace, LoggingType.eError);
+                Logging.Log(null, e.StackTrace, LoggingType.Error);
             }
         }
 
@@ -732,7 +732,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(null, e.StackTrace, LoggingType.eError);
+                Logging.Log(null, e.StackTrace, LoggingType.Error);
             }
             finally
             {
@@ -760,7 +760,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(null, e.StackTrace, LoggingType.eError);
+                Logging.Log(null, e.StackTrace, LoggingType.Error);
             }
         }
         #endregion
@@ -791,7 +791,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(null, e.StackTrace, LoggingType.eError);
+                Logging.Log(null, e.StackTrace, LoggingType.Error);
             }
         }
         #endregion

@@ -16,6 +16,7 @@ namespace Brivelin.AECPlus.Elements.Common
 	using Brivelin.AECPlus.Elements.Beams;
 	using Infragistics.Win.Misc;
     using Infragistics.Win.UltraWinEditors;
+    using ResourceHelper = Brivelin.AECPlus.ResourceHelper;
 
     //=======================================================================
 

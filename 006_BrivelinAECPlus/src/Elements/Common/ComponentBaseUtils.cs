@@ -70,7 +70,7 @@ namespace  Brivelin.AECPlus.Elements.Common
             }
             catch (Exception e)
             {
-                Logging.Log(null, e.StackTrace, LoggingType.debug);
+                Logging.Log(null, e.StackTrace, LoggingType.Debug);
                 return new BaseObjectCollList();
             }
         }

@@ -25,6 +25,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
     using Brivelin.AECPlus;
     using Brivelin.AECPlus.Elements.Common;
+    using ResourceHelper = Brivelin.AECPlus.ResourceHelper;
     #endregion
     /// <summary>
     /// An opening cut into a roof. Its outline is stored in RoofOpeningProperties and projected

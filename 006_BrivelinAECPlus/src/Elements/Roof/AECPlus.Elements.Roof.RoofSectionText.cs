@@ -19,6 +19,7 @@ namespace Brivelin.AECPlus.Elements.Roof
     using Brivelin.CyAEC.Elements;
 
     using Brivelin.AECPlus.Elements.Common;
+    using ResourceHelper = Brivelin.AECPlus.ResourceHelper;
     #endregion
 
     /// <summary>

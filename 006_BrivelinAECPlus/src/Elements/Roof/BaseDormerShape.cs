@@ -24,6 +24,7 @@ namespace Brivelin.AECPlus.Elements.Roof
     using Brivelin.CyMath.Geo3D;
     using Brivelin.CyNcStruct.Lib3D;
     using Brivelin.PrilaZo;
+    using ResourceHelper = Brivelin.AECPlus.ResourceHelper;
 
     [Serializable]
     public class BaseDormerShape : BaseDormer, IAECTreeElement
@@ -196,7 +197,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.METHOD);
+                Logging.Log(this, ex.StackTrace, LoggingType.Debug);
             }
         }
 
@@ -247,7 +248,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
             catch (Exception ex)
             {
-                Logging.Log(null, ex.StackTrace, LoggingType.METHOD);
+                Logging.Log(null, ex.StackTrace, LoggingType.Debug);
             }
         }
 
@@ -319,7 +320,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
             catch (Exception ex)
             {
-                Logging.Log(null, ex.StackTrace, LoggingType.METHOD);
+                Logging.Log(null, ex.StackTrace, LoggingType.Debug);
             }
         }
 
@@ -352,7 +353,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 }
                 catch (Exception ex)
                 {
-                    Logging.Log(null, ex.StackTrace, LoggingType.METHOD);
+                    Logging.Log(null, ex.StackTrace, LoggingType.Debug);
                 }
             }
             ((DormerShapeProperties)this.DormerProperties).ClearBuffer();
@@ -458,7 +459,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.METHOD);
+                Logging.Log(this, ex.StackTrace, LoggingType.Debug);
             }
         }
 
@@ -477,7 +478,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 }
                 catch (Exception ex)
                 {
-                    Logging.Log(this, ex.StackTrace, LoggingType.METHOD);
+                    Logging.Log(this, ex.StackTrace, LoggingType.Debug);
                     result = null;
                 }
                 return result;
@@ -639,7 +640,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
             catch (Exception ex)
             {
-                Logging.Log(null, ex.StackTrace, LoggingType.METHOD);
+                Logging.Log(null, ex.StackTrace, LoggingType.Debug);
             }
         }
 
@@ -651,7 +652,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.METHOD);
+                Logging.Log(this, ex.StackTrace, LoggingType.Debug);
             }
         }
 
@@ -785,7 +786,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.METHOD);
+                Logging.Log(this, ex.StackTrace, LoggingType.Debug);
                 result = false;
             }
             return result;
@@ -846,7 +847,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.METHOD);
+                Logging.Log(this, ex.StackTrace, LoggingType.Debug);
                 result = false;
             }
             finally
@@ -982,7 +983,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.METHOD);
+                Logging.Log(this, ex.StackTrace, LoggingType.Debug);
             }
         }
 

@@ -226,7 +226,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
             catch (Exception aEx)
             {
-                Logging.Log(this.aElem, aEx.StackTrace, LoggingType.Exception);
+                Logging.Log(this.aElem, aEx.StackTrace, LoggingType.ExceptionCaught);
             }
         }
 
@@ -309,7 +309,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
             catch (Exception aEx)
             {
-                Logging.Log(this.aElem, aEx.StackTrace, LoggingType.Exception);
+                Logging.Log(this.aElem, aEx.StackTrace, LoggingType.ExceptionCaught);
             }
         }
 
@@ -375,7 +375,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
             catch (Exception aEx)
             {
-                Logging.Log(this.aElem, aEx.StackTrace, LoggingType.Exception);
+                Logging.Log(this.aElem, aEx.StackTrace, LoggingType.ExceptionCaught);
             }
         }
 

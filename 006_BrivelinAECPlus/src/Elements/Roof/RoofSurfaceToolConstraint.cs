@@ -108,7 +108,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
             catch (Exception aEx)
             {
-                Brivelin.PrilaZo.Logging.Log(this, aEx.StackTrace, Brivelin.PrilaZo.LoggingType.Exception);
+                Brivelin.PrilaZo.Logging.Log(this, aEx.StackTrace, Brivelin.PrilaZo.LoggingType.ExceptionCaught);
                 return false;
             }
         }

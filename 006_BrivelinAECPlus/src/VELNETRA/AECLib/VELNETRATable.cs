@@ -6,6 +6,7 @@ using System.Xml;
 using Brivelin.CyNcStruct;
 using Brivelin.AECPlus;
 using Brivelin.PrilaZo;
+using ResourceHelper = Brivelin.AECPlus.ResourceHelper;
 
 namespace VELNETRA.AECLib
 {

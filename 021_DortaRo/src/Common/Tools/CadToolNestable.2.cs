@@ -10,8 +10,8 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
-using DortaRo.Elements;
-using DortaRo.Elements.BarElements;
+using global::DortaRo.Elements;
+using global::DortaRo.Elements.BarElements;
 
 namespace DortaRo.Common.Tools
 {
@@ -602,7 +602,7 @@ namespace DortaRo.Common.Tools
             // The tool reports itself as its result, so the caller can read state from the
             // finished tool.
             this.ResultingObject = this;
-            return Result.Finish;
+            return Result.Done;
         }
     }
 
@@ -611,7 +611,7 @@ namespace DortaRo.Common.Tools
     /// This tool expects the first point to choose a reference plane, the next to set the
     /// rectangle's first corner, and a later one to set the opposite corner.
     /// </summary>
-    public class CadToolRectOnPlane : DortaRo.Common.Tools.CadTool3dUniversal
+    public class CadToolRectOnPlane : global::DortaRo.Common.Tools.CadTool3dUniversal
     {
         public CadToolRectOnPlane(Document doc, Brivelin.CyCore.BFoil foil, string undoText, Brivelin.CyCore.Cursors.Cursor cursor):
             base(doc, foil, undoText, cursor, Tool.ExclusiveMode.NonExclusive, ToolPolygon.PolyType.Polyline)
@@ -650,7 +650,7 @@ namespace DortaRo.Common.Tools
                     P2 = new Vector3(this.targetPoint);
                     // Once the second corner is set, Continue is returned, which is where this
                     // tool's handling of the rectangle ends.
-                    return Result.Continue;
+                    return Result.GoOn;
                 }
             }
             return Result.None;

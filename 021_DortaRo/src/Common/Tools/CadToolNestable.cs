@@ -18,7 +18,8 @@ namespace DortaRo.Common.Tools
   using Brivelin.CyCore.Collections;
   using Brivelin.CyCore.Guides;
   using Brivelin.CyCore.Cursors;
-  using DortaRo.Elements;
+  using global::DortaRo.Elements;
+  using ResourceHelper = global::DortaRo.ResourceHelper;
 
   /// <summary>
   /// Nested tool that collects model elements by click. Shift adds to the selection when
@@ -51,7 +52,7 @@ namespace DortaRo.Common.Tools
         // Returning here keeps the Shift press from reaching the base handler. The flag is cleared
         // on any key release.
         if (this.MultiSelect)
-        { this.ShiftSelectionActive = true; return Tool.Result.ok; }
+        { this.ShiftSelectionActive = true; return Tool.Result.GoOn; }
       }
 
       if (e.KeyCode == Keys.Escape)
@@ -86,13 +87,13 @@ namespace DortaRo.Common.Tools
           FillMenu();
         }
       }
-      return Tool.Result.ok;
+      return Tool.Result.GoOn;
     }
 
     public override void Menu_ExitClick(object sender, EventArgs e)
     {
       base.Menu_ExitClick(sender, e);
-      Tool dummy = this.Document.ToolStack.Pop(Tool.Result.aborted);
+      Tool dummy = this.Document.ToolStack.Pop(Tool.Result.Abort);
     }
 
     public void DeSelectObjects(bool updateScreen)
@@ -191,7 +192,7 @@ namespace DortaRo.Common.Tools
         }
         AddSelectedObject(this.ShiftSelectionActive, element as BaseObject);
       }
-      return Tool.Result.ok;
+      return Tool.Result.GoOn;
     }
 
     public override void SetStatusbarText()
@@ -281,7 +282,7 @@ namespace DortaRo.Common.Tools
         // In single-selection mode Shift is passed on, so every click replaces the selection.
         if (singleSelection == false)
         {
-          this.ShiftSelectionActive = true; return Tool.Result.ok;
+          this.ShiftSelectionActive = true; return Tool.Result.GoOn;
         }
       }
 
@@ -312,13 +313,13 @@ namespace DortaRo.Common.Tools
           this.menu = contextMenu;
         }
       }
-      return Tool.Result.ok;
+      return Tool.Result.GoOn;
     }
 
     public override void Menu_ExitClick(object sender, EventArgs e)
     {
       base.Menu_ExitClick(sender, e);
-      Tool dummy = this.Document.ToolStack.Pop(Tool.Result.aborted);
+      Tool dummy = this.Document.ToolStack.Pop(Tool.Result.Abort);
     }
 
     protected Tool.Result AddSelectedObject(bool multiSelect, PlanePN pln)
@@ -369,7 +370,7 @@ namespace DortaRo.Common.Tools
       CursorNCPosition();
       ////////////
 
-      return Tool.Result.ok;
+      return Tool.Result.GoOn;
 
     } // AddSelectedPlane
 
@@ -377,7 +378,7 @@ namespace DortaRo.Common.Tools
     {
       // Highlighting works only with the bar selection cursor. Each plane's triangles are tagged
       // with the plane's source object before they are added.
-      DortaRo.Elements.BarTools.Cursor3dSelectBar curs = this.Cursor as DortaRo.Elements.BarTools.Cursor3dSelectBar;
+      global::DortaRo.Elements.BarTools.Cursor3dSelectBar curs = this.Cursor as global::DortaRo.Elements.BarTools.Cursor3dSelectBar;
       if (curs == null) return;
       curs.ClearPlanes();
       foreach (PlanePN pn in this.selectedPln)
@@ -403,7 +404,7 @@ namespace DortaRo.Common.Tools
         PlanePN pln = SnapPlanePN(out obj);
         if (pln == null)
         {
-          return Tool.Result.ok;
+          return Tool.Result.GoOn;
         }
         // Lines and guides give triangles built from the line and plane, and AEC elements give the
         // surface under the cursor. Any other snap is ignored, so the selection changes only when
@@ -425,13 +426,13 @@ namespace DortaRo.Common.Tools
             Triangle3List tri = Cursor3dUniversal.SurfaceUnderCursor(this, point);
             if (tri == null)
             {
-              return Tool.Result.ok;
+              return Tool.Result.GoOn;
             }
             pln.Point.Tag = tri;
           }
           else
           {
-            return Tool.Result.ok;
+            return Tool.Result.GoOn;
           }
         pln.Tag = obj;
         return AddSelectedObject(this.ShiftSelectionActive, pln);
@@ -440,7 +441,7 @@ namespace DortaRo.Common.Tools
       {
         // Only the stack trace is logged. The click is then ignored, and the tool stays active.
         Logging.Log(this, ex.StackTrace, LoggingType.Error);
-        return Tool.Result.ok;
+        return Tool.Result.GoOn;
       }
     }
 

@@ -258,7 +258,7 @@ namespace DortaRo.Common.Tools
             catch (Exception e1)
             {
                 // Failures are logged so that one bad guide does not stop the rest of the cursor.
-                Logging.Log(this, "DrawFacadeReference í2", e1);
+                Logging.Log(this, "DrawFacadeReference í2", e1, LoggingType.ExceptionCaught);
 
             }
         }
@@ -935,7 +935,7 @@ namespace DortaRo.Common.Tools
             }
             catch (Exception e1)
             {
-                Logging.Log(this, "DrawSolid3D", e1);
+                Logging.Log(this, "DrawSolid3D", e1, LoggingType.ExceptionCaught);
 
             }
         }
@@ -1063,7 +1063,7 @@ namespace DortaRo.Common.Tools
             }
             catch (Exception e1)
             {
-                Logging.Log(this, "DrawSolidrot3DMitModel", e1);
+                Logging.Log(this, "DrawSolidrot3DMitModel", e1, LoggingType.ExceptionCaught);
 
             }
         }
@@ -1276,7 +1276,7 @@ namespace DortaRo.Common.Tools
             }
             catch (Exception e1)
             {
-                Logging.Log(null, "SurfaceUnderCursor1", e1);
+                Logging.Log(null, "SurfaceUnderCursor1", e1, LoggingType.ExceptionCaught);
                 return null;
             }
         }
@@ -1313,7 +1313,7 @@ namespace DortaRo.Common.Tools
             }
             catch (Exception e1)
             {
-                Logging.Log(this, "DrawSurfaceUnderCursor", e1);
+                Logging.Log(this, "DrawSurfaceUnderCursor", e1, LoggingType.ExceptionCaught);
                 // On failure the partly filled green node is emptied, so no incomplete surface is
                 // shown.
                 nodeGreen.ClearGeometry();
@@ -1362,7 +1362,7 @@ namespace DortaRo.Common.Tools
             }
             catch (Exception e1)
             {
-                Logging.Log(this, "DrawCurrRoofSurfaceUnderCursor3D", e1);
+                Logging.Log(this, "DrawCurrRoofSurfaceUnderCursor3D", e1, LoggingType.ExceptionCaught);
 
             }
         }
@@ -1416,7 +1416,7 @@ namespace DortaRo.Common.Tools
             }
             catch (Exception e1)
             {
-                Logging.Log(this, "DrawEdgeUnderCursor3D", e1);
+                Logging.Log(this, "DrawEdgeUnderCursor3D", e1, LoggingType.ExceptionCaught);
             }
         }
         void DrawOrthoPlane3D(CadTool3dUniversal theTool)
@@ -1490,7 +1490,7 @@ namespace DortaRo.Common.Tools
             }
             catch (Exception e1)
             {
-                Logging.Log(this, "DrawFacadeReference í7", e1);
+                Logging.Log(this, "DrawFacadeReference í7", e1, LoggingType.ExceptionCaught);
 
             }
         }
@@ -1563,7 +1563,7 @@ namespace DortaRo.Common.Tools
             }
             catch (Exception e1)
             {
-                Logging.Log(this, "DrawFacadeReference í7", e1);
+                Logging.Log(this, "DrawFacadeReference í7", e1, LoggingType.ExceptionCaught);
 
             }
         }
@@ -1696,7 +1696,7 @@ namespace DortaRo.Common.Tools
             }
             catch (Exception e1)
             {
-                Logging.Log(this, "LocalDrawPolygon3D ­1", e1);
+                Logging.Log(this, "LocalDrawPolygon3D ­1", e1, LoggingType.ExceptionCaught);
 
             }
 
@@ -1735,7 +1735,7 @@ namespace DortaRo.Common.Tools
             }
             catch (Exception e1)
             {
-                Logging.Log(this, "LocalDrawPolygon3D ­1", e1);
+                Logging.Log(this, "LocalDrawPolygon3D ­1", e1, LoggingType.ExceptionCaught);
 
             }
 

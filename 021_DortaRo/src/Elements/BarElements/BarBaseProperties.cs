@@ -18,8 +18,8 @@ namespace DortaRo.Elements.BarElements
   using Brivelin.CyNcStruct.CAM;
   using Brivelin.PrilaZo;
 
-  using DortaRo.Common;
-  using DortaRo.Elements;
+  using global::DortaRo.Common;
+  using global::DortaRo.Elements;
 
   /// <summary>
   /// Persisted bar cross-section settings that also build the beam node in the model tree.

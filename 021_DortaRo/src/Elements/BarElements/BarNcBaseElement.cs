@@ -237,7 +237,7 @@ namespace DortaRo.Elements.BarElements
 			}
 			catch (Exception ex)
 			{
-				Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+				Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
 			}
 		}
 
@@ -283,7 +283,7 @@ namespace DortaRo.Elements.BarElements
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+                Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
                 return new Vector3();
             }
         }
@@ -381,7 +381,7 @@ namespace DortaRo.Elements.BarElements
 			}
 			catch (Exception ex)
 			{
-				Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+				Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
 			}
 		}
 
@@ -394,7 +394,7 @@ namespace DortaRo.Elements.BarElements
 			}
 			catch (Exception ex)
 			{
-				Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+				Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
 			}
 		}
 
@@ -409,7 +409,7 @@ namespace DortaRo.Elements.BarElements
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+                Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
             }
         }
 
@@ -528,7 +528,7 @@ namespace DortaRo.Elements.BarElements
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+                Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
             }
         }
 
@@ -580,7 +580,7 @@ namespace DortaRo.Elements.BarElements
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+                Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
                 return false;
             }
         }
@@ -607,7 +607,7 @@ namespace DortaRo.Elements.BarElements
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+                Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
                 return false;
             }
         }
@@ -746,7 +746,7 @@ namespace DortaRo.Elements.BarElements
             }
             catch (Exception ex)
             {
-                Brivelin.PrilaZo.Logging.Log(null, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Exception);
+                Brivelin.PrilaZo.Logging.Log(null, ex.StackTrace, Brivelin.PrilaZo.LoggingType.ExceptionCaught);
                 return false;
             }
         }
@@ -815,7 +815,7 @@ namespace DortaRo.Elements.BarElements
 				}
 
 				// Should never reach here
-				Logging.Log(this, A.VN.L(6259), LoggingType.mbWarning);
+				Logging.Log(this, A.VN.L(6259), LoggingType.Warning);
 				properties = new BarBaseProperties(GetType(), 0, true);
 				var p = Properties.Add(properties);
 				return properties;
@@ -875,7 +875,7 @@ namespace DortaRo.Elements.BarElements
 			}
 			catch (Exception ex)
 			{
-				Brivelin.PrilaZo.Logging.Log(this, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Exception);
+				Brivelin.PrilaZo.Logging.Log(this, ex.StackTrace, Brivelin.PrilaZo.LoggingType.ExceptionCaught);
 			}
 		}
 

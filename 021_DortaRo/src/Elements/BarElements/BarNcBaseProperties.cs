@@ -565,7 +565,7 @@ namespace DortaRo.Elements.BarElements
       }
       catch (Exception e)
       {
-        Logging.Log(this, e.StackTrace, LoggingType.LOGERROR);
+        Logging.Log(this, e.StackTrace, LoggingType.Error);
 
         return false;
       }
@@ -616,7 +616,7 @@ namespace DortaRo.Elements.BarElements
         }
         catch (Exception ee)
         {
-          Logging.Log(this, ee.StackTrace, LoggingType.LOGERROR);
+          Logging.Log(this, ee.StackTrace, LoggingType.Error);
 
           return 0.0;
         }
@@ -629,7 +629,7 @@ namespace DortaRo.Elements.BarElements
         }
         catch (Exception e)
         {
-          Logging.Log(this, e.StackTrace, LoggingType.LOGERROR);
+          Logging.Log(this, e.StackTrace, LoggingType.Error);
         }
       }
     }
@@ -644,7 +644,7 @@ namespace DortaRo.Elements.BarElements
         }
         catch (Exception eee)
         {
-          Logging.Log(this, eee.StackTrace, LoggingType.LOGERROR);
+          Logging.Log(this, eee.StackTrace, LoggingType.Error);
 
           return 0.0;
         }
@@ -657,7 +657,7 @@ namespace DortaRo.Elements.BarElements
         }
         catch (Exception e)
         {
-          Logging.Log(this, e.StackTrace, LoggingType.LOGERROR);
+          Logging.Log(this, e.StackTrace, LoggingType.Error);
         }
       }
     }
@@ -672,7 +672,7 @@ namespace DortaRo.Elements.BarElements
         }
         catch (Exception eee)
         {
-          Logging.Log(this, eee.StackTrace, LoggingType.LOGERROR);
+          Logging.Log(this, eee.StackTrace, LoggingType.Error);
 
           return 0.0;
         }
@@ -685,7 +685,7 @@ namespace DortaRo.Elements.BarElements
         }
         catch (Exception e)
         {
-          Logging.Log(this, e.StackTrace, LoggingType.LOGERROR);
+          Logging.Log(this, e.StackTrace, LoggingType.Error);
         }
       }
     }
@@ -700,7 +700,7 @@ namespace DortaRo.Elements.BarElements
         }
         catch (Exception ee)
         {
-          Logging.Log(this, ee.StackTrace, LoggingType.LOGERROR);
+          Logging.Log(this, ee.StackTrace, LoggingType.Error);
 
           return "";
         }
@@ -713,7 +713,7 @@ namespace DortaRo.Elements.BarElements
         }
         catch (Exception e)
         {
-          Logging.Log(this, e.StackTrace, LoggingType.LOGERROR);
+          Logging.Log(this, e.StackTrace, LoggingType.Error);
         }
       }
     }
@@ -726,7 +726,7 @@ namespace DortaRo.Elements.BarElements
       }
       catch (Exception e)
       {
-        Logging.Log(this, e.StackTrace, LoggingType.LOGERROR);
+        Logging.Log(this, e.StackTrace, LoggingType.Error);
       }
     }
 
@@ -742,7 +742,7 @@ namespace DortaRo.Elements.BarElements
       }
       catch (Exception ee)
       {
-        Logging.Log(this, ee.StackTrace, LoggingType.LOGERROR);
+        Logging.Log(this, ee.StackTrace, LoggingType.Error);
 
         return true;
       }

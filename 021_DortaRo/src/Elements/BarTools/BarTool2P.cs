@@ -41,7 +41,7 @@ namespace DortaRo.Elements.BarTools
 		public override void Menu_CancelClick(object sender, EventArgs e)
 		{
 			UpdateAllViews(ViewUpdateReason.cursor);
-			document.ToolStack.Pop(Result.aborted);
+			document.ToolStack.Pop(Result.Abort);
 		}
 
 		#region SetTargetPoint

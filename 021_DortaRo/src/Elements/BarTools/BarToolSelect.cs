@@ -52,7 +52,7 @@ namespace DortaRo.Elements.BarTools
             if (e.KeyCode == Keys.ShiftKey && MultiSelect)
             {
                 ShiftSelectionActive = true;
-                return Result.Continue;
+                return Result.GoOn;
             }
 
             return base.OnKeyDown(sender, e, viewMap);
@@ -76,7 +76,7 @@ namespace DortaRo.Elements.BarTools
             }
             // Always continues, whatever the base handler returned, so a mouse-up never ends
             // selection.
-            return Result.Continue;
+            return Result.GoOn;
         }
 
         public override void Menu_ExitClick(object sender, EventArgs e)
@@ -155,7 +155,7 @@ namespace DortaRo.Elements.BarTools
 
                 AddSelectedObject(ShiftSelectionActive, barEle);
             }
-            return Tool.Result.Continue;
+            return Tool.Result.GoOn;
          }
 
 

@@ -180,7 +180,7 @@ namespace DortaRo.Elements.BarTools
                 }
 			}
 			catch (Exception ex) {
-				Logging.Log(this, 5939, ex, LoggingType.Warning);
+				Logging.Log(this, A.VN.L(5939), ex, LoggingType.Warning);
 			}
 		}
 
@@ -206,7 +206,7 @@ namespace DortaRo.Elements.BarTools
 				}
 			}
 			catch (Exception ex) {
-				Logging.Log(this, 5962, ex, LoggingType.Warning);
+				Logging.Log(this, A.VN.L(5962), ex, LoggingType.Warning);
 			}
 		}
 
@@ -554,7 +554,7 @@ namespace DortaRo.Elements.BarTools
                 }
 			}
 			catch (Exception ex) {
-				Logging.Log(this, 5999, ex, LoggingType.Warning);
+				Logging.Log(this, A.VN.L(5999), ex, LoggingType.Warning);
                 this.surfaceNode.ClearGeometry();
 			}
 		}
@@ -654,7 +654,7 @@ namespace DortaRo.Elements.BarTools
                 }
 			}
 			catch (Exception ex) {
-				Logging.Log(this, 6048, ex, LoggingType.Warning);
+				Logging.Log(this, A.VN.L(6048), ex, LoggingType.Warning);
 			}
 		}
 
@@ -881,7 +881,7 @@ namespace DortaRo.Elements.BarTools
                 }
 			}
 			catch (Exception ex) {
-				Logging.Log(this, 6081, ex, LoggingType.Warning);
+				Logging.Log(this, A.VN.L(6081), ex, LoggingType.Warning);
 			}
         }
 
@@ -950,7 +950,7 @@ namespace DortaRo.Elements.BarTools
 				}
 			}
 			catch (Exception ex) {
-				Logging.Log(this, 6102, ex, LoggingType.Warning);
+				Logging.Log(this, A.VN.L(6102), ex, LoggingType.Warning);
                 this.planeNode.ClearGeometry();
 			}
 		}
@@ -966,7 +966,7 @@ namespace DortaRo.Elements.BarTools
 				}
 			}
 			catch (Exception ex) {
-				Logging.Log(this, 6139, ex, LoggingType.Warning);
+				Logging.Log(this, A.VN.L(6139), ex, LoggingType.Warning);
                 this.planeNode.ClearGeometry();
 			}
 		}

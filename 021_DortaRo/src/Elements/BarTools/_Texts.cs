@@ -6,8 +6,8 @@ namespace DortaRo.Elements.BarTools
 /// </summary>
 internal class BarElementHolder
 {
-    internal DortaRo.Elements.BarElements.BarNcBaseElement Element;
-    public BarElementHolder(DortaRo.Elements.BarElements.BarNcBaseElement element) { this.Element=element; }
+    internal global::DortaRo.Elements.BarElements.BarNcBaseElement Element;
+    public BarElementHolder(global::DortaRo.Elements.BarElements.BarNcBaseElement element) { this.Element=element; }
 }
 
 /// <summary>
@@ -15,8 +15,8 @@ internal class BarElementHolder
 /// </summary>
 internal class BarElementReference
 {
-    internal DortaRo.Elements.BarElements.BarNcBaseElement Element;
-    public BarElementReference(DortaRo.Elements.BarElements.BarNcBaseElement element) { this.Element=element; }
+    internal global::DortaRo.Elements.BarElements.BarNcBaseElement Element;
+    public BarElementReference(global::DortaRo.Elements.BarElements.BarNcBaseElement element) { this.Element=element; }
 }
 
 }

@@ -188,7 +188,7 @@ namespace DortaRo.Elements.MoveAndCopy
                     if (null != this.referencePlane)
                         referenceNormal.CopyValuesFrom(this.referencePlane.Normal);
                     else
-                        return Result.executed;
+                        return Result.Done;
 
                     stepCount = 3;
                     UniversalCursor3D.CursorFlags = 0;
@@ -247,7 +247,7 @@ namespace DortaRo.Elements.MoveAndCopy
                     if (null != this.referencePlane)
                         destinationNormal.CopyValuesFrom(referencePlane.Normal);
                     else
-                        return Result.executed;
+                        return Result.Done;
                     // 2nd, now reference normal instruction
                     stepCount = 5;
                     UniversalCursor3D.CursorFlags = 0;
@@ -269,13 +269,13 @@ namespace DortaRo.Elements.MoveAndCopy
                 else
                     return ResetTool();
 
-                return Result.executed;
+                return Result.Done;
             }
             catch (Exception Ex)
             {
                 // Only the stack trace is logged; the fatalError result ends the tool.
                 Logging.Log(this, Ex.StackTrace, LoggingType.Debug);
-                return Result.fatalError;
+                return Result.Abort;
             }
         }
 

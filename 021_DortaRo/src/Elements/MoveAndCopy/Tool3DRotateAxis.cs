@@ -195,7 +195,7 @@ namespace DortaRo.Elements.MoveAndCopy
                     if (null == handlePointMatrix)
                     {
                         this.stepCount = 3;
-                        return Result.executed;
+                        return Result.Done;
                     }
                     this.angle = CalcAngleX(TargetPoint);
                     // The handle is turned so its zero angle points at the reference point; later
@@ -225,11 +225,11 @@ namespace DortaRo.Elements.MoveAndCopy
                 }
                 else
                     return ResetTool();
-                return Result.executed;
+                return Result.Done;
             }
             catch
             {
-                return Result.fatalError;
+                return Result.Abort;
             }
         }
     }

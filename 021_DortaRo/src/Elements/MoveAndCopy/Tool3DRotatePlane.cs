@@ -175,7 +175,7 @@ namespace DortaRo.Elements.MoveAndCopy
                     if (null != this.referencePlane)
                         planeNormal.CopyValuesFrom(this.referencePlane.Normal);
                     else
-                        return Result.executed;
+                        return Result.Done;
                     stepCount = 3;
                     UniversalCursor3D.CursorFlags = 0;
                     UniversalCursor3D.CursorFlags = Common.Tools.Cursor3dUniversalFlags.crosswire;
@@ -205,7 +205,7 @@ namespace DortaRo.Elements.MoveAndCopy
                     // A direction point on the centre gives no direction; the click is ignored and
                     // step 4 repeats.
                     if (v.Length < 0.0001)
-                        return Result.executed;
+                        return Result.Done;
                     v.Normalize();
                     Vector3 zAxis = this.planeNormal;
                     // Y = Z x X completes a right-handed frame only if the direction lies in the
@@ -240,11 +240,11 @@ namespace DortaRo.Elements.MoveAndCopy
                 }
                 else
                     return ResetTool();
-                return Result.executed;
+                return Result.Done;
             }
             catch
             {
-                return Result.fatalError;
+                return Result.Abort;
             }
         }
     }

@@ -8,14 +8,15 @@ namespace DortaRo.Elements.Pages
     using Brivelin.CyNcStruct;
     using Brivelin.CyNcStruct.CAM;
     using Brivelin.PrilaZo;
-    using DortaRo.Elements.BarElements;
-    using DortaRo.Elements.BarTools;
+    using global::DortaRo.Elements.BarElements;
+    using global::DortaRo.Elements.BarTools;
     using System;
     using System.Collections;
     using System.Runtime.CompilerServices;
     using System.Windows.Forms;
     using Infragistics.Win.Misc;
     using Infragistics.Win.UltraWinTabControl;
+    using ResourceHelper = global::DortaRo.ResourceHelper;
 
     public partial class BarEleBasePage : CyUserDialogPage
     {

@@ -283,7 +283,7 @@ namespace DortaRo.Elements.Pages
                 }
                 catch (Exception ex)
                 {
-                    Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+                    Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
                 }
                 result = UpdateDialogDataResult.UpdateSucceeded;
             }

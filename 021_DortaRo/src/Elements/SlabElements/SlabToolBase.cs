@@ -264,7 +264,7 @@ namespace DortaRo.Elements.SlabElements
                 if (Poly.Points.Count > 2)
                 {
                     CreateAndInsert();
-                    return Tool.Result.Finish;
+                    return Tool.Result.Done;
                 }
             }
 
@@ -339,7 +339,7 @@ namespace DortaRo.Elements.SlabElements
 
                 }
 
-                return Tool.Result.Continue;
+                return Tool.Result.GoOn;
 
             }
             catch (Exception ex)
@@ -360,7 +360,7 @@ namespace DortaRo.Elements.SlabElements
 
             // A Finish from the base key handling, such as Enter, inserts the slab and restarts
             // the tool.
-            if (retValue == Tool.Result.Finish)
+            if (retValue == Tool.Result.Done)
             {
                 CreateAndInsert();
                 retValue = this.ResetTool();
@@ -377,7 +377,7 @@ namespace DortaRo.Elements.SlabElements
 
                 // Escape ends the tool without inserting anything.
                 if (e.KeyCode == Keys.Escape)
-                    return Tool.Result.Finish;
+                    return Tool.Result.Done;
 
                 // ChangeCursorStyle
                 if ((this.Count > 0))

@@ -1,0 +1,85 @@
+namespace DortaRo.Common.Tools
+{
+  using System.Drawing;
+
+  using Brivelin.CyCore;
+  using Brivelin.CyCore.Collections;
+  using Brivelin.CyCore.Cursors;
+  using Brivelin.CyCore.Tools;
+  using Brivelin.CyCore.Views;
+  using Brivelin.CyMath;
+  using Brivelin.CyMath.Geo3D;
+  using Brivelin.PrilaZo;
+  using Brivelin.AECPlus.Tools;
+
+  /// <summary>
+  /// The 3D input tool of the bar, slab and edit tools: AECPlus' ToolMulti3D under the names this
+  /// part uses, with the universal 3D cursor.
+  /// </summary>
+  public class CadTool3dUniversal : ToolMulti3D
+  {
+    public CadTool3dUniversal(Document doc, BFoil foil, string undoText, Cursor cursor,
+      Tool.ExclusiveMode exclusiveMode, ToolPolygon.PolyType polyType)
+      : base(doc, foil, undoText, cursor, exclusiveMode, polyType)
+    {
+    }
+
+    public Cursor3dUniversal UniversalCursor3D { get { return this.cursor as Cursor3dUniversal; } }
+
+    public override void CreateCursor()
+    {
+      this.cursor = new Cursor3dUniversal(this);
+    }
+
+    /// <summary>
+    /// Local matrix of a bar on the given axis.
+    /// </summary>
+    public Matrix34 GetBarMatrix(Line3 axis)
+    {
+      return this.GetBeamMatrix(axis);
+    }
+
+    public double GetWorldSnapRadius()
+    {
+      return this.GetWourldSnapRadius();
+    }
+
+    /// <summary>
+    /// World snap radius measured on the plane: the view rays through the current point and one
+    /// snap radius beside it, cut with the plane. Without a plane, or where a ray runs along it,
+    /// the radius at the current point's depth.
+    /// </summary>
+    public double GetWorldSnapRadiusOnPlane(PlanePN plane)
+    {
+      ViewMapGeo viewMap = this.CurrentViewMap as ViewMapGeo;
+      if (plane == null || !(viewMap is ViewMap3D))
+        return this.GetWourldSnapRadius();
+      Point snapPoint = viewMap.WCtoDC(this.currentPoint);
+      Ray ray = viewMap.GetViewRay(snapPoint);
+      Ray ray1 = viewMap.GetViewRay(new Point(snapPoint.X + Application.Settings.Snap.SnapRadius, snapPoint.Y));
+      Vector3 p = plane.Intersection(ray.origin, ray.origin + ray.direction);
+      Vector3 p1 = plane.Intersection(ray1.origin, ray1.origin + ray1.direction);
+      if (p == null || p1 == null)
+        return this.GetWourldSnapRadius();
+      return System.Math.Max(0.0005, p.GetDistanceTo(p1));
+    }
+
+    /// <summary>
+    /// Clears the selection state of the objects in model and views, and redraws all views when
+    /// asked.
+    /// </summary>
+    public static void DeSelectObjects(bool updateScreen, Document document, BaseObjectCollList objects)
+    {
+      if (document == null || objects == null)
+        return;
+      foreach (BaseObject obj in objects)
+      {
+        foreach (ViewMan viewMan in document.ViewManContainer)
+          obj.Deselect(viewMan);
+        obj.IsSelected = false;
+      }
+      if (updateScreen)
+        document.UpdateAllViews(ViewUpdateReason.InvalidateView, null);
+    }
+  }
+}
