@@ -49,7 +49,8 @@ namespace Brivelin.CyCore
 		/// </summary>
 		ObjectFinalizedUpdate,
 		ObjectFinalizedTransform,
-		ObjectFinalizedResize
+		ObjectFinalizedResize,
+		ClearReferences
 	}
 
 }

@@ -9,7 +9,8 @@ namespace Brivelin.CyCore
 		public enum ContextMenuType
 		{
 			init,
-			createItem
+			createItem,
+			ViewCubeContextMenu
 		}
 
 		private Brivelin.CyCore.CompleteContextMenuEventArgs.ContextMenuType type;

@@ -13,7 +13,9 @@ namespace Brivelin.CyCore
       /// combined.
       /// </summary>
       WaitCursor = 1,
-      AccumulateUpdates = 2
+      AccumulateUpdates = 2,
+      Selection = 4,
+      Snap = 8
    }
 
 }

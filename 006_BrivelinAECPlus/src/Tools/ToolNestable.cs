@@ -484,7 +484,7 @@ namespace Brivelin.AECPlus.Tools
 		/// </summary>
 		public override Tool.Result OnMouseLeave(object sender, EventArgs e, IViewMapGeo viewMap)
 		{
-			return Result.Running;
+			return Result.GoOn;
 		}
 
 		public override Tool.Result OnMouseUp(object sender, MouseEventArgs e, IViewMapGeo viewMap, ContextMenu contextMenu)
@@ -502,7 +502,7 @@ namespace Brivelin.AECPlus.Tools
 		protected Tool.Result LeaveObject()
 		{
 			base.ResultingObject = this;
-			return Tool.Result.ReturnObject;
+			return Tool.Result.Object;
 		}
 		#endregion protected
 

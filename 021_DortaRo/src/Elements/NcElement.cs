@@ -198,7 +198,7 @@ namespace DortaRo.Elements
         /// </summary>
         public override object GetUpdateData(Brivelin.CyAEC.Elements.TreeMutationReason reason)
         {
-            if (reason == Brivelin.CyAEC.Elements.TreeMutationReason.Insert)
+            if (reason == Brivelin.CyAEC.Elements.TreeMutationReason.Inserted)
             {
                 return null;
             }
@@ -257,12 +257,12 @@ namespace DortaRo.Elements
             {
                 // A material change only recolors the existing scene nodes, with no rebuild of the
                 // solids.
-                case Brivelin.CyGUI.Base.DialogChangeReason.Material:
+                case Brivelin.CyGUI.Base.DialogChangeReason.VisualSubParamChanged:
                     {
                         ApplyVisualizationMaterials();
                         return;
                     }
-                case Brivelin.CyGUI.Base.DialogChangeReason.Geometry:
+                case Brivelin.CyGUI.Base.DialogChangeReason.VisualParamChanged:
                     {
                         ConstructSolidGeometry();
                         this.visualizationObject = this.CreateVisualizationObject();
@@ -293,12 +293,12 @@ namespace DortaRo.Elements
 
                     switch (eventArgs.Description)
                     {
-                        case Brivelin.CyCore.BaseObjectEventDescription.AddReference:
-                        case Brivelin.CyCore.BaseObjectEventDescription.RemoveReference:
+                        case Brivelin.CyCore.BaseObjectEventDescription.ObjectReferenceAdded:
+                        case Brivelin.CyCore.BaseObjectEventDescription.ObjectReferenceRemoved:
                             {
                                 break;
                             }
-                        case Brivelin.CyCore.BaseObjectEventDescription.ChildModified:
+                        case Brivelin.CyCore.BaseObjectEventDescription.ObjectChanged:
                             {
                                 NcElement nele = ele;
                                 // A modified child that is not yet in the list is added as a cut
@@ -317,7 +317,7 @@ namespace DortaRo.Elements
                                 }
                                 break;
                             }
-                        case Brivelin.CyCore.BaseObjectEventDescription.RemoveReferences:
+                        case Brivelin.CyCore.BaseObjectEventDescription.ObjectReferenceDetached:
                         case Brivelin.CyCore.BaseObjectEventDescription.ClearReferences:
                             {
                                 if (this.DiffElementGuids.Count > 0)
@@ -332,8 +332,8 @@ namespace DortaRo.Elements
                                 }
                                 break;
                             }
-                        case Brivelin.CyCore.BaseObjectEventDescription.Deleted:
-                        case Brivelin.CyCore.BaseObjectEventDescription.ReferenceDeleted:
+                        case Brivelin.CyCore.BaseObjectEventDescription.ObjectDeleted:
+                        case Brivelin.CyCore.BaseObjectEventDescription.ObjectDocRemoved:
                             {
                                 // A deleted element that was being cut away is removed from the
                                 // list first, so the rebuild no longer tries to subtract it.
@@ -380,7 +380,7 @@ namespace DortaRo.Elements
                 {
                     switch (eventArgs.Description)
                     {
-                        case Brivelin.CyCore.BaseObjectEventDescription.RemoveReferences:
+                        case Brivelin.CyCore.BaseObjectEventDescription.ObjectReferenceDetached:
                             if (this.DiffElementGuids.Count > 0)
                             {
                                 this.Document.ViewManRemove(this, true);
@@ -392,7 +392,7 @@ namespace DortaRo.Elements
                                 this.Document.ViewManInsert(this, true);
                             }
                             break;
-                        case Brivelin.CyCore.BaseObjectEventDescription.Modified:
+                        case Brivelin.CyCore.BaseObjectEventDescription.ObjectChanged:
                             this.Document.ViewManRemove(this, true);
                             if (this.visualizationObject != null)
                             {
@@ -531,7 +531,7 @@ namespace DortaRo.Elements
 
         public void CallUpdateModifiedObjectChanged()
         {
-            UpdateModified(new BaseObjectEventArgs(this, BaseObjectEventDescription.Modified, null));
+            UpdateModified(new BaseObjectEventArgs(this, BaseObjectEventDescription.ObjectChanged, null));
         }
 
         /// <summary> This method is for halfwall and slab selected to rebuild the tree.

@@ -57,7 +57,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 				if(this.MultiSelect)
 				{
 					this.ShiftSelectionActive=true;
-					return Tool.Result.InWork;
+					return Tool.Result.GoOn;
 				}
 			}
 			return base.OnKeyDown (sender, e, viewMap);
@@ -78,7 +78,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 				this.menu=contextMenu;
 				this.FillMenu();
 			}
-			return Tool.Result.InWork;
+			return Tool.Result.GoOn;
 		}
 
 
@@ -164,7 +164,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 				}
 				this.AddSelectedObject(this.ShiftSelectionActive,beam);
 			}
-			return Tool.Result.InWork;
+			return Tool.Result.GoOn;
 		}
 
 		/// <summary>

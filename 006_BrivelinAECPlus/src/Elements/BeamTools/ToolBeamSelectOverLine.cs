@@ -189,7 +189,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                     this.foundObj.Add(beam);
                 }
                 
-                return Tool.Result.InWork;
+                return Tool.Result.GoOn;
             }
             else
             {
@@ -212,7 +212,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                 // Without a beam cursor the tool stays in work instead of leaving, so foundObj is
                 // not handed back.
                 if(curs==null)
-                    return Tool.Result.InWork;
+                    return Tool.Result.GoOn;
                 curs.ClearLines();
                 return LeaveObject();
             }

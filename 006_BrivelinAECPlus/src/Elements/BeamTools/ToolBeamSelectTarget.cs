@@ -76,7 +76,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 				beam.Bough.Tag=point.Clone() as Vector3;
 				AddSelectedObject(this.ShiftSelectionActive,beam);
 			}
-			return Tool.Result.InWork;
+			return Tool.Result.GoOn;
 		}
 	}
 }

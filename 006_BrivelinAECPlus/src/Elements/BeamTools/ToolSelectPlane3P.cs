@@ -75,7 +75,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 					this.FillMenu();
 				}
 			}
-			return Tool.Result.InWork;
+			return Tool.Result.GoOn;
 		}
 
 		/// <summary>
@@ -119,7 +119,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 				help=this.Step;help++;this.Step=help;
                 this.nLine.p1 = GetInterPoint(0);
 
-				return Tool.Result.InWork;
+				return Tool.Result.GoOn;
 			}
 			else if(this.Step==1)
 			{
@@ -127,7 +127,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                 this.nLine.p2 = GetInterPoint(0);
 			
                 
-				return Tool.Result.InWork;
+				return Tool.Result.GoOn;
 			}
             else if (this.Step == 2)
 			{
@@ -136,11 +136,11 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 				// Stops the mouse from overwriting the fixed third corner.
 				this.IsCursor=false;
                 
-				return Tool.Result.InWork;
+				return Tool.Result.GoOn;
 			}
 			
 		
-			return Tool.Result.InWork;
+			return Tool.Result.GoOn;
 		}
 		
 		public  override void SetStatusbarText()

@@ -6,6 +6,7 @@ using System.Diagnostics;
 using Brivelin.CyAEC.Elements;
 
 using Brivelin.CyCore;
+using Brivelin.PrilaZo;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;

@@ -243,7 +243,7 @@ namespace DortaRo.Elements.MoveAndCopy
 			relMovements = new Vector3();
 			mObjects.Clear();
 			CntToCopy = 1;
-			return Tool.Result.__FWApp_NO_ERROR;
+			return Tool.Result.GoOn;
 		}
 
 		/// <summary>

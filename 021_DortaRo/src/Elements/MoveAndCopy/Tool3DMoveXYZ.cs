@@ -137,11 +137,11 @@ namespace DortaRo.Elements.MoveAndCopy
 					// tool.
 					return ResetTool();
 				}
-				return Tool.Result.__FWApp_NO_ERROR;
+				return Tool.Result.GoOn;
 			}
 			catch
 			{
-				return Tool.Result.esc;
+				return Tool.Result.Abort;
 			}
 		}
 
@@ -152,7 +152,7 @@ namespace DortaRo.Elements.MoveAndCopy
 		protected override Tool.Result ResetTool()
 		{
             base.ResetTool();
-			return Tool.Result.__FWApp_RESTART;
+			return Tool.Result.GoOn;
 		}
 	}
 }

@@ -236,7 +236,7 @@ namespace DortaRo.Elements.MoveAndCopy
                     }
                     ResetTool();
                     // Unlike the other steps this returns cancelled after the reset.
-                    return Result.cancelled;
+                    return Result.Abort;
                 }
                 else
                     return ResetTool();
