@@ -54,7 +54,7 @@ namespace DortaRo.Elements.MoveAndCopy
                             {
                                 if (sel.Solids != null)
                                 {
-                                    foreach (ISolid sld in sel.Solids)
+                                    foreach (Solid sld in sel.Solids)
                                     {
                                         Poly3ExList polyEx = sld.FacesPolys();
                                         if (polyEx != null)
@@ -111,7 +111,7 @@ namespace DortaRo.Elements.MoveAndCopy
                             BConstructionalElement sel = obj as BConstructionalElement;
                             if (sel != null && sel.Solids != null)
                             {
-                                foreach (ISolid sld in sel.Solids)
+                                foreach (Solid sld in sel.Solids)
                                 {
                                     Poly3ExList polyEx = sld.FacesPolys();
                                     if (polyEx != null)
@@ -241,9 +241,9 @@ namespace DortaRo.Elements.MoveAndCopy
 
             if (axisTool.StepCount == 4)
             {
-                pis.Add(new paintInfo(axisTool.T, axisTool.TargetPoint, Color.DarkOrange));
+                pis.Add(new paintInfo(axisTool.AxisStart, axisTool.TargetPoint, Color.DarkOrange));
 
-                Vector3 p = CadTool3dUniversal.PerpendicularPoint(axisTool.T, axisTool.H, axisTool.TargetPoint);
+                Vector3 p = CadTool3dUniversal.PerpendicularPoint(axisTool.AxisStart, axisTool.AxisEnd, axisTool.TargetPoint);
                 if (p != null)
                 {
                     // If the target already lies on the axis, this angle is about zero and the
@@ -257,16 +257,16 @@ namespace DortaRo.Elements.MoveAndCopy
             {
                 double angleX = axisTool.CalcAngleX(axisTool.TargetPoint);
                 double xLen = 0.25;
-                Vector3 TUperpTarget = CadTool3dUniversal.PerpendicularPoint(axisTool.T, axisTool.H, axisTool.U);
+                Vector3 TUperpTarget = CadTool3dUniversal.PerpendicularPoint(axisTool.AxisStart, axisTool.AxisEnd, axisTool.LastRotationPoint);
                 if (TUperpTarget != null)
                 {
-                    double axisLen = axisTool.U.GetDistanceTo(TUperpTarget);
+                    double axisLen = axisTool.LastRotationPoint.GetDistanceTo(TUperpTarget);
                     // The arc radius is two-thirds of the distance from U to the axis, capped at
                     // 0.5. For example, a distance of 0.3 gives 0.1998, and anything of 0.5 or
                     // more gives 0.333.
                     xLen = Util.Min(0.5, axisLen) * 0.666;
 
-                    Vector3 n = Vector3.Normalize(axisTool.H - axisTool.T);
+                    Vector3 n = Vector3.Normalize(axisTool.AxisEnd - axisTool.AxisStart);
                     Vector3 n2 = Vector3.Normalize(axisTool.TargetPoint - TUperpTarget);
                     Vector3 nx = Vector3.CrossProduct(n2, n);
                     // A 0.001 shift back along the axis keeps the arc from overlapping the
@@ -278,12 +278,12 @@ namespace DortaRo.Elements.MoveAndCopy
                     if (Util.Abs(angleX) > 1e-4)
                         paintInfo.PlusEquInvAngle('X', angleX, xLen, Color.DarkBlue, m, pis);
 
-                    Vector3 nTUp = Vector3.Normalize(axisTool.U - axisTool.T);
+                    Vector3 nTUp = Vector3.Normalize(axisTool.LastRotationPoint - axisTool.AxisStart);
                     // Taking (n×nTUp)×nTUp gives a normal that lies in the plane of the axis and
                     // the T–U line and is perpendicular to T–U. This makes planeTU contain the T–U
                     // line.
                     Vector3 nx2 = Vector3.CrossProduct(Vector3.CrossProduct(n, nTUp), nTUp);
-                    PlanePN planeTU = new PlanePN(axisTool.T, nx2);
+                    PlanePN planeTU = new PlanePN(axisTool.AxisStart, nx2);
 
                     // A zero cross product means the target direction is parallel to the axis, so
                     // there is no plane to build the construction lines in.
@@ -292,7 +292,7 @@ namespace DortaRo.Elements.MoveAndCopy
                         // A default matrix is used because these lines are already in world
                         // coordinates.
                         Matrix34 m1 = new Matrix34();
-                        PlanePN planeT = new PlanePN(axisTool.T, n);
+                        PlanePN planeT = new PlanePN(axisTool.AxisStart, n);
                         // The ray runs from the target along the axis. It is projected onto the
                         // plane through T and onto the T–U plane.
                         Brivelin.CyNcStruct.Lib3D.RayXYZ ray = new Brivelin.CyNcStruct.Lib3D.RayXYZ(false, axisTool.TargetPoint, n);
@@ -303,12 +303,12 @@ namespace DortaRo.Elements.MoveAndCopy
                             paintInfo.PlusEquInv(new Line3(ndir3, axisTool.TargetPoint), Color.CornflowerBlue, m1, pis);
                             Vector3 x2 = ray.InterSection(planeTU);
                             if (x2 != null)
-                                paintInfo.PlusEquInv(new Line3(axisTool.T - off, x2 - off), Color.CornflowerBlue, m1, pis);
+                                paintInfo.PlusEquInv(new Line3(axisTool.AxisStart - off, x2 - off), Color.CornflowerBlue, m1, pis);
 
                             paintInfo.PlusEquInv(new Line3(ndir3, axisTool.HandlePointMatrix.Origin), Color.DarkBlue, m1, pis);
                         }
                         else
-                            paintInfo.PlusEquInv(new Line3(axisTool.T, axisTool.TargetPoint), Color.DarkBlue, m1, pis);
+                            paintInfo.PlusEquInv(new Line3(axisTool.AxisStart, axisTool.TargetPoint), Color.DarkBlue, m1, pis);
 
                     }
                 }
@@ -366,13 +366,13 @@ namespace DortaRo.Elements.MoveAndCopy
             List<paintInfo> pis = new List<paintInfo>();
             if (rotateTool.StepCount == 4)
             {
-                pis.Add(new paintInfo(rotateTool.M, rotateTool.TargetPoint, Color.DarkRed));
+                pis.Add(new paintInfo(rotateTool.rotationCenter, rotateTool.TargetPoint, Color.DarkRed));
             }
             else if (rotateTool.StepCount == 5)
             {
                 double angleZ = rotateTool.CalcAngleZ(rotateTool.TargetPoint);
                 double zLen = 0.25;
-                double axisLen = rotateTool.P.GetDistanceTo(rotateTool.M);
+                double axisLen = rotateTool.directionPoint.GetDistanceTo(rotateTool.rotationCenter);
                 // The 0.25 default is always overwritten here. The radius is two-thirds of
                 // min(|P–M|, 0.5).
                 zLen = Util.Min(0.5, axisLen) * 0.666;
@@ -385,7 +385,7 @@ namespace DortaRo.Elements.MoveAndCopy
                 if (Util.Abs(angleZ) > 1e-4)
                     paintInfo.PlusEquInvAngle('Z', angleZ, zLen, Color.Black, m, pis);
 
-                paintInfo.PlusEquInv(new Line3(rotateTool.M, rotateTool.TargetPoint), Color.Black, new Matrix34(), pis);
+                paintInfo.PlusEquInv(new Line3(rotateTool.rotationCenter, rotateTool.TargetPoint), Color.Black, new Matrix34(), pis);
 
                 // The blue line from target to current point is drawn only when the two differ by
                 // more than 1e-3.
