@@ -30,14 +30,14 @@ namespace Brivelin.AECPlus.Tools
         // Nothing.
         switch(base.ValueType)
         {
-          case Brivelin.CyGUI.Controls.NumericValueType.Nothing:
-            return eBatiNumericValueType.Nothing;
+          case Brivelin.CyGUI.Controls.NumericValueType.Common:
+            return eBatiNumericValueType.Common;
           case Brivelin.CyGUI.Controls.NumericValueType.Angle:
             return eBatiNumericValueType.Angle;
-          case Brivelin.CyGUI.Controls.NumericValueType.Value:
+          case Brivelin.CyGUI.Controls.NumericValueType.Common:
             return eBatiNumericValueType.Length;
           default:
-            return eBatiNumericValueType.Nothing;
+            return eBatiNumericValueType.Common;
         }
       }
       set
@@ -46,14 +46,14 @@ namespace Brivelin.AECPlus.Tools
         // the base ValueType unchanged.
         switch(value)
         {
-          case eBatiNumericValueType.Nothing:
-            base.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Nothing;
+          case eBatiNumericValueType.Common:
+            base.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             break;
           case eBatiNumericValueType.Angle:
             base.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Angle;
             break;
           case eBatiNumericValueType.Length:
-            base.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Value;
+            base.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             break;
           default:
             break;

@@ -29,5 +29,6 @@ public enum CursorMulti3DFlags
     beamTwoPoints = 0x400,
     noRubberBand = 0x800,
     roofUnderCursor = 0x1000,
-    crossWireBox = 0x2000
+    crossWireBox = 0x2000,
+    none = 0
 }

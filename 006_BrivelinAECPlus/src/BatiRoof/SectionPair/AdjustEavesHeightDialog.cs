@@ -131,7 +131,7 @@ namespace Brivelin.AECPlus.BatiRoof.SectionPair
       this.eavesHeight_.Name = "eavesHeight_";
       this.eavesHeight_.RoundValue = false;
       this.eavesHeight_.Value = 1.0;
-      this.eavesHeight_.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Double;
+      this.eavesHeight_.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
       this.eavesHeight_.Leave += new System.EventHandler(this.eavesHeight__Leave);
       resources.ApplyResources(this.eavesHeightLabel_, "eavesHeightLabel_");
       this.eavesHeightLabel_.Name = "eavesHeightLabel_";

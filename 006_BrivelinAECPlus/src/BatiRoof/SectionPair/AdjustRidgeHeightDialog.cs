@@ -112,7 +112,7 @@ namespace Brivelin.AECPlus.BatiRoof.SectionPair
       this.ridgeHeight_.MaxValue = 9999.0;
       this.ridgeHeight_.Name = "ridgeHeight_";
       this.ridgeHeight_.Value = 1.0;
-      this.ridgeHeight_.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Double;
+      this.ridgeHeight_.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
       this.ridgeHeight_.Leave += new System.EventHandler(this.ridgeHeight__Leave);
       resources.ApplyResources(this.eavesHeightLabel_, "eavesHeightLabel_");
       this.eavesHeightLabel_.Name = "eavesHeightLabel_";

@@ -13,7 +13,13 @@ public enum ComponentManuelFlags
     rotated = 4,
     transformed = 8,
     copied = 0x10,
-    removed_CNC = 0x20
+    removed_CNC = 0x20,
+    none = 0,
+    Ghost = 0x40,
+    barWithFix = 0x80,
+    barWithFixAndBoes = 0x100,
+    firstPoint1 = 0x200,
+    firstPoint24 = 0x400
 }
 
 public enum eWallOrientation

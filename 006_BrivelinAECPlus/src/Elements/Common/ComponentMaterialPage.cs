@@ -133,7 +133,7 @@ namespace Brivelin.AECPlus.Elements.Common
             {
                 this.updatingDialogData = true;
 
-                this.opManual.Checked = FlagSet.AnyFlagsSet(prop.ManuelStatus, (int)ComponentManuelFlags.manuel);
+                this.opManual.Checked = FlagSet.AnyFlagsSet(prop.ManuelStatus, (int)ComponentManuelFlags.material);
 
                 this.LanguageChanged();
 
@@ -145,12 +145,12 @@ namespace Brivelin.AECPlus.Elements.Common
             {
                 // Only the manuel bit is set or cleared; other flags such as geometrical or
                 // material locks are kept.
-                if (this.opManual.Checked) prop.ManuelStatus |= (int)ComponentManuelFlags.manuel;
+                if (this.opManual.Checked) prop.ManuelStatus |= (int)ComponentManuelFlags.material;
                 else
                     if (prop.ManuelStatus != (int)ComponentManuelFlags.none)
                     {
                         int i = prop.ManuelStatus;
-                        FlagSet.RemoveFlag(ref i, (int)ComponentManuelFlags.manuel);
+                        FlagSet.RemoveFlag(ref i, (int)ComponentManuelFlags.material);
                         prop.ManuelStatus = i;
                     }
 

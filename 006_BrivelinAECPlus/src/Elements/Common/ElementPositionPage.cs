@@ -405,7 +405,7 @@ namespace Brivelin.AECPlus.Elements.Common
             this.numericEditorOffsetHorizontalDistance.MinValue = -1000;
             this.numericEditorOffsetHorizontalDistance.Name = "numericEditorOffsetHorizontalDistance";
             this.numericEditorOffsetHorizontalDistance.Value = 1;
-            this.numericEditorOffsetHorizontalDistance.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Decimal;
+            this.numericEditorOffsetHorizontalDistance.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             this.numericEditorOffsetHorizontalDistance.ValueChanged += new System.EventHandler(this.OnOffsetHorizontalDistanceChanged);
             // 
             // labelOffsetHorizontalDistance
@@ -422,7 +422,7 @@ namespace Brivelin.AECPlus.Elements.Common
             this.numericEditorOffsetVerticalDistance.MinValue = -1000;
             this.numericEditorOffsetVerticalDistance.Name = "numericEditorOffsetVerticalDistance";
             this.numericEditorOffsetVerticalDistance.Value = 1;
-            this.numericEditorOffsetVerticalDistance.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Decimal;
+            this.numericEditorOffsetVerticalDistance.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             // 
             // labelOffsetVerticalDistance
             // 

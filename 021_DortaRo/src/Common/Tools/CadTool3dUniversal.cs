@@ -24,7 +24,51 @@ namespace DortaRo.Common.Tools
     {
     }
 
+    /// <summary>
+    /// Kind of the current snap, as the cursor marks it.
+    /// </summary>
+    public enum eSnapType
+    {
+      nothing,
+      edge,
+      intersectionWithEdge,
+      point
+    }
+
     public Cursor3dUniversal UniversalCursor3D { get { return this.cursor as Cursor3dUniversal; } }
+
+    /// <summary>
+    /// The first snap of the current point: on a line an edge, on an intersection an
+    /// intersection with an edge, on a point a point; nothing without a snap (or on a plane).
+    /// </summary>
+    public eSnapType SnapType
+    {
+      get
+      {
+        SnapInfo si = this.SnapInfo;
+        if (si == null || si.Count == 0)
+          return eSnapType.nothing;
+        switch (si[0].Type)
+        {
+          case SnapData.SnapType.Line: return eSnapType.edge;
+          case SnapData.SnapType.Intersection: return eSnapType.intersectionWithEdge;
+          case SnapData.SnapType.Point: return eSnapType.point;
+          default: return eSnapType.nothing;
+        }
+      }
+    }
+
+    public new Matrix34 ReferenceplaneMatrix
+    {
+      get { return this.referencePlaneMatrix; }
+      set { this.referencePlaneMatrix = value; }
+    }
+
+    public new Matrix34 ReferenceplaneMatrixInvers
+    {
+      get { return this.referencePlaneMatrixInvers; }
+      set { this.referencePlaneMatrixInvers = value; }
+    }
 
     public override void CreateCursor()
     {

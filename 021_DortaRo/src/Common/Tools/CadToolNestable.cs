@@ -20,6 +20,8 @@ namespace DortaRo.Common.Tools
   using Brivelin.CyCore.Cursors;
   using global::DortaRo.Elements;
   using ResourceHelper = global::DortaRo.ResourceHelper;
+  using Application = Brivelin.CyCore.Application;
+  using Cursor = Brivelin.CyCore.Cursors.Cursor;
 
   /// <summary>
   /// Nested tool that collects model elements by click. Shift adds to the selection when

@@ -30,5 +30,6 @@ namespace DortaRo.Common.Tools
 		roofUnderCursor = 0x1000,
 		crossWireBox = 0x2000,
 		crossWireBoxWithoutCoordinateSymbol = 0x4000,
+		none = 0,
 	}
 }

@@ -170,9 +170,9 @@ namespace DortaRo.Elements.BarElements
 
 				if (sourceProps.Bough.Clients.Count != targetProps.Bough.Clients.Count)
 				{
-					sourceProps.SetManuelFlag(ComponentManuelFlags.HeightByUser);
+					sourceProps.SetManuelFlag(ComponentManuelFlags.geometrical);
 					sourceProps.SetManuelFlag(ComponentManuelFlags.Ghost);
-					targetProps.SetManuelFlag(ComponentManuelFlags.HeightByUser);
+					targetProps.SetManuelFlag(ComponentManuelFlags.geometrical);
 					targetProps.SetManuelFlag(ComponentManuelFlags.Ghost);
 				}
 			}
@@ -318,7 +318,7 @@ namespace DortaRo.Elements.BarElements
 				if (viewMan is ViewManTopView) 
 				{
 						bool NcManuel;
-						NcManuel = NcBaseProperties.IsManuel(ComponentManuelFlags.HeightByUser);
+						NcManuel = NcBaseProperties.IsManuel(ComponentManuelFlags.geometrical);
 						LineProperties pens = null;
 						// Parts with a manually set height are drawn with a thin royal-blue pen so
 						// they stand out in plan.
@@ -343,7 +343,7 @@ namespace DortaRo.Elements.BarElements
 				}
 				else if (viewMan is ViewManSection)
 				{
-					bool IsManuel = NcBaseProperties.ManuelStatus.AnyFlagsSet((int)ComponentManuelFlags.HeightByUser);
+					bool IsManuel = NcBaseProperties.ManuelStatus.AnyFlagsSet((int)ComponentManuelFlags.geometrical);
 
 					//get drawing style and draw class from the Node if exists
 					Brivelin.AECPlus.AECEventArgs args = new Brivelin.AECPlus.AECEventArgs(viewMan, Brivelin.AECPlus.eAECEventArgsDescription.DrawingClass); 
@@ -424,7 +424,7 @@ namespace DortaRo.Elements.BarElements
 			
 
 			// A pasted copy is treated as user-positioned.
-			SetManuel(ComponentManuelFlags.PositionByUser);
+			SetManuel(ComponentManuelFlags.transformed);
 		}
 
         /// <summary>
@@ -760,7 +760,7 @@ namespace DortaRo.Elements.BarElements
             if (MoveAxis(Bough, refPoint))
             {
                 ConstructSolidGeometry();
-                SetManuel(ComponentManuelFlags.HeightByUser);
+                SetManuel(ComponentManuelFlags.geometrical);
                 return true;
             }
             else
@@ -780,7 +780,7 @@ namespace DortaRo.Elements.BarElements
                 // True when the field is set, or otherwise when the height was set by the user.
                 if (!isManualPossible)
                 {
-                    bool isManual = IsManuel(ComponentManuelFlags.HeightByUser);
+                    bool isManual = IsManuel(ComponentManuelFlags.geometrical);
                     if (isManual)
                         return true;
                     else

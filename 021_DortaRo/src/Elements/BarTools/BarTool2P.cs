@@ -10,6 +10,8 @@ using Brivelin.PrilaZo;
 using Brivelin.CyGUI;
 using DortaRo.Common.Tools;
 using DortaRo.Elements.BarElements;
+using Application = Brivelin.CyCore.Application;
+using Cursor = Brivelin.CyCore.Cursors.Cursor;
 
 namespace DortaRo.Elements.BarTools
 {

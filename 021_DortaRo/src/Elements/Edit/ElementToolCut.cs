@@ -13,6 +13,7 @@ using DortaRo.Common.Tools;
 using DortaRo.Elements.BarElements;
 using DortaRo.Elements.BarTools;
 using CyDebug=Brivelin.PrilaZo.Debug;
+using Brivelin.CyCore.Collections;
 
 namespace DortaRo.Elements.Edit
 {

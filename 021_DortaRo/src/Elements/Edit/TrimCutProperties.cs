@@ -14,6 +14,7 @@ using Brivelin.CyCore.Serialization;
 using DortaRo.Common.Tools;
 using DortaRo.Elements.BarElements;
 using DortaRo.Elements.BarTools;
+using Brivelin.CyCore.Collections;
 
 namespace DortaRo.Elements.Edit
 {

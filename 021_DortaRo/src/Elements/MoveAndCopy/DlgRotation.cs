@@ -81,7 +81,7 @@ namespace DortaRo.Elements.MoveAndCopy
 			resources.ApplyResources(labelAngle, VN.L(5266));
 			labelAngle.Name = VN.L(5266);
 			((Control)numAngle).BackColor = Color.Transparent;
-			numAngle.BatiValueType = eBatiNumericValueType.angle;
+			numAngle.BatiValueType = eBatiNumericValueType.Angle;
 			((NumericEditor)numAngle).DecimalPlaces = 5;
 			((NumericEditor)numAngle).LabelWidth = 40;
 			resources.ApplyResources(numAngle, VN.L(5287));

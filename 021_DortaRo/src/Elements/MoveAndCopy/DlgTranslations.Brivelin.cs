@@ -43,7 +43,7 @@ namespace DortaRo.Elements.MoveAndCopy
             this.b1_NumX.MinValue = -1000D;
             this.b1_NumX.Name = "b1_NumX";
             this.b1_NumX.Value = 1D;
-            this.b1_NumX.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Double;
+            this.b1_NumX.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             this.b1_NumX.ValueChanged += new System.EventHandler(this.B1_NumX_ValueChanged_1);
             // 
             // label1
@@ -61,7 +61,7 @@ namespace DortaRo.Elements.MoveAndCopy
             this.b2_NumY.MinValue = -1000D;
             this.b2_NumY.Name = "b2_NumY";
             this.b2_NumY.Value = 1D;
-            this.b2_NumY.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Double;
+            this.b2_NumY.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             this.b2_NumY.ValueChanged += new System.EventHandler(this.B1_NumX_ValueChanged_1);
             // 
             // label2
@@ -79,7 +79,7 @@ namespace DortaRo.Elements.MoveAndCopy
             this.b3_NumZ.MinValue = -1000D;
             this.b3_NumZ.Name = "b3_NumZ";
             this.b3_NumZ.Value = 1D;
-            this.b3_NumZ.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Double;
+            this.b3_NumZ.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             this.b3_NumZ.ValueChanged += new System.EventHandler(this.B1_NumX_ValueChanged_1);
             // 
             // label3

@@ -157,7 +157,7 @@ namespace DortaRo.Elements.Pages
             this.B_A.MinValue = 0.001D;
             this.B_A.Name = "B_A";
             this.B_A.Value = 1D;
-            this.B_A.ValueType = Brivelin.CyGUI.Controls.NumericValueType.LengthValue;
+            this.B_A.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // B_B
             // 
@@ -169,7 +169,7 @@ namespace DortaRo.Elements.Pages
             this.B_B.MinValue = 0.001D;
             this.B_B.Name = "B_B";
             this.B_B.Value = 1D;
-            this.B_B.ValueType = Brivelin.CyGUI.Controls.NumericValueType.LengthValue;
+            this.B_B.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // ultraTabPageControl3
             // 
@@ -213,7 +213,7 @@ namespace DortaRo.Elements.Pages
             this.E_NominalDiameter.MinValue = 0.001D;
             this.E_NominalDiameter.Name = "E_NominalDiameter";
             this.E_NominalDiameter.Value = 1D;
-            this.E_NominalDiameter.ValueType = Brivelin.CyGUI.Controls.NumericValueType.LengthValue;
+            this.E_NominalDiameter.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // E_WallThickness
             // 
@@ -225,7 +225,7 @@ namespace DortaRo.Elements.Pages
             this.E_WallThickness.MinValue = 0.001D;
             this.E_WallThickness.Name = "E_WallThickness";
             this.E_WallThickness.Value = 1D;
-            this.E_WallThickness.ValueType = Brivelin.CyGUI.Controls.NumericValueType.LengthValue;
+            this.E_WallThickness.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // ultraTabPageControl2
             // 
@@ -271,7 +271,7 @@ namespace DortaRo.Elements.Pages
             this.I_WebThickness.MinValue = 0.001D;
             this.I_WebThickness.Name = "I_WebThickness";
             this.I_WebThickness.Value = 1D;
-            this.I_WebThickness.ValueType = Brivelin.CyGUI.Controls.NumericValueType.LengthValue;
+            this.I_WebThickness.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // I_FlangeThickness
             // 
@@ -283,7 +283,7 @@ namespace DortaRo.Elements.Pages
             this.I_FlangeThickness.MinValue = 0.001D;
             this.I_FlangeThickness.Name = "I_FlangeThickness";
             this.I_FlangeThickness.Value = 1D;
-            this.I_FlangeThickness.ValueType = Brivelin.CyGUI.Controls.NumericValueType.LengthValue;
+            this.I_FlangeThickness.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // ultraLabel7
             // 
@@ -307,7 +307,7 @@ namespace DortaRo.Elements.Pages
             this.I_B.MinValue = 0.001D;
             this.I_B.Name = "I_B";
             this.I_B.Value = 1D;
-            this.I_B.ValueType = Brivelin.CyGUI.Controls.NumericValueType.LengthValue;
+            this.I_B.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // I_A
             // 
@@ -319,7 +319,7 @@ namespace DortaRo.Elements.Pages
             this.I_A.MinValue = 0.001D;
             this.I_A.Name = "I_A";
             this.I_A.Value = 1D;
-            this.I_A.ValueType = Brivelin.CyGUI.Controls.NumericValueType.LengthValue;
+            this.I_A.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // ultraLabel10
             // 
@@ -336,7 +336,7 @@ namespace DortaRo.Elements.Pages
             this.L.MinValue = 0.001D;
             this.L.Name = "L";
             this.L.Value = 1D;
-            this.L.ValueType = Brivelin.CyGUI.Controls.NumericValueType.LengthValue;
+            this.L.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // CrossSectionDirectionCursorGroup
             // 
@@ -558,7 +558,7 @@ namespace DortaRo.Elements.Pages
             this.B_Thinkness.MaxValue = 10000D;
             this.B_Thinkness.Name = "B_Thinkness";
             this.B_Thinkness.Value = 1D;
-            this.B_Thinkness.ValueType = Brivelin.CyGUI.Controls.NumericValueType.LengthValue;
+            this.B_Thinkness.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // BarEleBasePage
             // 

@@ -380,7 +380,7 @@ namespace DortaRo.Elements.Pages
             this.numericEditor1.MinValue = -1000;
             this.numericEditor1.Name = "numericEditor1";
             this.numericEditor1.Value = 1;
-            this.numericEditor1.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Distance;
+            this.numericEditor1.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // ultraGroupBox1
             // 

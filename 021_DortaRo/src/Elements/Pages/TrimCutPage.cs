@@ -220,7 +220,7 @@ namespace DortaRo.Elements.Pages
             this.numericDistance.MinValue = -9999;
             this.numericDistance.Name = "numericDistance";
             this.numericDistance.Value = 1;
-            this.numericDistance.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Distance;
+            this.numericDistance.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // ultraCheckEditorChangeCutingSide
             // 

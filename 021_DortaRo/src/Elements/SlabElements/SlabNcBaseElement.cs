@@ -260,7 +260,7 @@ namespace DortaRo.Elements.SlabElements
                 {
                     // Contours set manually are drawn in plan with a 0.25-wide blue line, so they
                     // stand apart from generated ones.
-                    bool isManuel = this.NcBaseProperties.IsManuel(ComponentManuelFlags.Contour);
+                    bool isManuel = this.NcBaseProperties.IsManuel(ComponentManuelFlags.geometrical);
 
                     LineProperties lp = null;
                     if (isManuel)
@@ -280,7 +280,7 @@ namespace DortaRo.Elements.SlabElements
                 else
                     if (viewMan is ViewManSection)
                     {
-                        FlagSet.AnyFlagsSet(this.NcBaseProperties.ManuelStatus, ComponentManuelFlags.Contour);
+                        FlagSet.AnyFlagsSet(this.NcBaseProperties.ManuelStatus, ComponentManuelFlags.geometrical);
                         AECEventArgs args = new AECEventArgs(viewMan, eAECEventArgsDescription.LineProperties);
                         // Section line style comes from whatever handler fills returnedData. When
                         // nothing answers with LineProperties, default properties are used.

@@ -284,7 +284,7 @@ namespace DortaRo.Elements.SlabElements
                     // The first click only fixes the reference plane. In a 2D view it also becomes
                     // the first contour point.
                     SetReferencePlane(point);
-                    UniversalCursor3D.CursorFlags = Cursor3dUniversalFlags.None;
+                    UniversalCursor3D.CursorFlags = Cursor3dUniversalFlags.none;
                     UniversalCursor3D.CursorFlags = Cursor3dUniversalFlags.crosswire;
 
                     if ((this.CurrentViewMap as ViewMap2D) != null)
@@ -333,7 +333,7 @@ namespace DortaRo.Elements.SlabElements
                     SetTargetPoint(this.CurrentViewMap as ViewMapGeo);
 
                     P1 = new Vector3(targetPoint);
-                    UniversalCursor3D.CursorFlags = Cursor3dUniversalFlags.None;
+                    UniversalCursor3D.CursorFlags = Cursor3dUniversalFlags.none;
                     UniversalCursor3D.CursorFlags = Cursor3dUniversalFlags.crosswire | Cursor3dUniversalFlags.polygon | Cursor3dUniversalFlags.crossWireBoxWithoutCoordinateSymbol;
 
 
