@@ -15,7 +15,8 @@ namespace Brivelin.CyCore
       WaitCursor = 1,
       AccumulateUpdates = 2,
       Selection = 4,
-      Snap = 8
+      Snap = 8,
+      enable = 16
    }
 
 }

@@ -578,7 +578,7 @@ namespace DortaRo.Common.Tools
         public override Result OnMouseLeave(object sender, EventArgs e, IViewMapGeo viewMap)
         {
             // Leaving the view with the mouse never ends or changes the tool.
-            return Result.None;
+            return Result.GoOn;
         }
 
         /// <summary>
@@ -593,7 +593,7 @@ namespace DortaRo.Common.Tools
         {
             // All views are redrawn before the base handles the release, so the redraw happens
             // even if the base ends the tool.
-            this.UpdateAllViews(ViewUpdateReason.JustRedraw);
+            this.UpdateAllViews(ViewUpdateReason.InvalidateView);
             return base.OnMouseUp(sender, e, viewMap, contextMenu);
         }
 
@@ -653,7 +653,7 @@ namespace DortaRo.Common.Tools
                     return Result.GoOn;
                 }
             }
-            return Result.None;
+            return Result.GoOn;
         }
 
         public override void SetStatusbarText()

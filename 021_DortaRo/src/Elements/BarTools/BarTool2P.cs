@@ -42,7 +42,7 @@ namespace DortaRo.Elements.BarTools
 		/// </summary>
 		public override void Menu_CancelClick(object sender, EventArgs e)
 		{
-			UpdateAllViews(ViewUpdateReason.cursor);
+			UpdateAllViews(ViewUpdateReason.DrawCursor);
 			document.ToolStack.Pop(Result.Abort);
 		}
 
@@ -91,10 +91,10 @@ namespace DortaRo.Elements.BarTools
 				// The collected points are cleared so the next click starts a new bar.
 				this.Poly.Points.Clear();
 
-				return Result.success;
+				return Result.GoOn;
 			}
 
-			return Result.success;
+			return Result.GoOn;
 		} 
 		#endregion
 

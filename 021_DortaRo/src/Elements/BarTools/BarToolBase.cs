@@ -525,7 +525,7 @@ namespace DortaRo.Elements.BarTools
 
         public override void Menu_CancelClick(object sender, EventArgs e)
         {
-            UpdateAllViews(ViewUpdateReason.Normal); // loescht Cursor im CurrentViewMap
+            UpdateAllViews(ViewUpdateReason.ClearCursor); // loescht Cursor im CurrentViewMap
             document.ToolStack.Pop(Tool.Result.Ended);
         }
 

@@ -438,12 +438,12 @@ namespace DortaRo.Elements.Pages
             UpdateDialogDataResult result;
             if (this.updatingDialogData)
             {
-                return UpdateDialogDataResult.CompleteUpdate;
+                return UpdateDialogDataResult.NoOperation;
             }
             BarBaseProperties data = base.Data as BarBaseProperties;
             if (data == null)
             {
-                return UpdateDialogDataResult.Failure;
+                return UpdateDialogDataResult.DataTypeInvalid;
             }
             if (!updateDialogData)
             {
@@ -460,7 +460,7 @@ namespace DortaRo.Elements.Pages
                 this.I_WebThickness.Value = data.WebThickness;
                 this.ResetCrossSectionDirCursor((BarNcBaseProperties)data);
                 this.RefreshCrossSectionDirCursorVisble((BarNcBaseProperties) data);
-                result = UpdateDialogDataResult.Refresh;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -511,7 +511,7 @@ namespace DortaRo.Elements.Pages
                 {
                     Logging.Log(this, exception1.StackTrace, LoggingType.Warning);
                 }
-                result = UpdateDialogDataResult.Success;
+                result = UpdateDialogDataResult.DataValidated;
             }
             this.updatingDialogData = false;
             return result;

@@ -215,9 +215,9 @@ namespace DortaRo.Elements.Pages
             // Re-entrancy guard: setting control values below raises change events that call back
             // into this method.
             if (this.updatingDialogData)
-                return UpdateDialogDataResult.Nothing;
+                return UpdateDialogDataResult.NoOperation;
             if (!(Data is BarNcBaseProperties))
-                return UpdateDialogDataResult.FailedNoData;
+                return UpdateDialogDataResult.DataTypeInvalid;
 
             UpdateDialogDataResult result;
             if (!updateDialogData)
@@ -256,7 +256,7 @@ namespace DortaRo.Elements.Pages
                     else
                         this.numericEditor1.Value = lastSuppHeight;
                 }
-                result = UpdateDialogDataResult.Success;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -285,7 +285,7 @@ namespace DortaRo.Elements.Pages
                 {
                     Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
                 }
-                result = UpdateDialogDataResult.UpdateSucceeded;
+                result = UpdateDialogDataResult.DataValidated;
             }
 
             this.updatingDialogData = false;

@@ -110,12 +110,12 @@ namespace DortaRo.Elements.Pages
             // Re-entry guard. Filling the GUI below sets control values, and the callbacks from
             // that can re-enter here; without this the partly filled controls would be written
             // back into props.
-            if (updatingDialogData) return Brivelin.CyGUI.Base.UpdateDialogDataResult.None;
+            if (updatingDialogData) return Brivelin.CyGUI.Base.UpdateDialogDataResult.NoOperation;
 
             SlabNcBaseProperties props = NcBaseProperties;
             // With no slab properties to show there is nothing to edit, so the dialog is asked to
             // close.
-            if (props == null) return Brivelin.CyGUI.Base.UpdateDialogDataResult.CloseDialog;
+            if (props == null) return Brivelin.CyGUI.Base.UpdateDialogDataResult.DataTypeInvalid;
 
             Brivelin.CyGUI.Base.UpdateDialogDataResult result;
 
@@ -134,7 +134,7 @@ namespace DortaRo.Elements.Pages
                 }
 
                 var dmy = CurrentTool3D;
-                result = Brivelin.CyGUI.Base.UpdateDialogDataResult.FieldContent;
+                result = Brivelin.CyGUI.Base.UpdateDialogDataResult.DialogUpdated;
             }
             else // daten in die dialogData zurückfüllen
             {
@@ -162,7 +162,7 @@ namespace DortaRo.Elements.Pages
                     Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 }
 
-                result = Brivelin.CyGUI.Base.UpdateDialogDataResult.DataValues;
+                result = Brivelin.CyGUI.Base.UpdateDialogDataResult.DataValidated;
             }
 
             // Reset on both branches. An exception escaping the fill branch would leave the flag

@@ -62,10 +62,10 @@ namespace DortaRo.Elements.Pages
         protected override UpdateDialogDataResult UpdateDialogData(bool updateDialogData)
         {
             if (this.updatingDialogData)
-                return UpdateDialogDataResult.Nothing;
+                return UpdateDialogDataResult.NoOperation;
             TrimCutProperties properties = Data as TrimCutProperties;
             if (null == properties)
-                return UpdateDialogDataResult.FailedNoData;
+                return UpdateDialogDataResult.DataTypeInvalid;
             this.UpdateChangeCutingSideVisibility(properties);
             UpdateDialogDataResult result;
             if (!updateDialogData)
@@ -75,13 +75,13 @@ namespace DortaRo.Elements.Pages
                 this.numericDistance.Value = properties.Distance;
                 ultraCheckEditorChangeCutingSide.Checked
                      = properties.ChangeCutingSide;
-                result = UpdateDialogDataResult.Success;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
                 properties.Distance = this.numericDistance.Value;
                 properties.ChangeCutingSide = ultraCheckEditorChangeCutingSide.Checked;
-                result = UpdateDialogDataResult.UpdateSucceeded;
+                result = UpdateDialogDataResult.DataValidated;
             }
 
             /* Remove */

@@ -345,7 +345,7 @@ namespace DortaRo.Elements.SlabElements
             catch (Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Tool.Result.Error;
+                return Tool.Result.Abort;
             }
         }
 
@@ -365,7 +365,7 @@ namespace DortaRo.Elements.SlabElements
                 CreateAndInsert();
                 retValue = this.ResetTool();
             }
-            else if (retValue == Tool.Result.Error)
+            else if (retValue == Tool.Result.Abort)
             {
                 this.Poly.Points.Clear();
                 return retValue;
