@@ -23,6 +23,7 @@ namespace Brivelin.CyNcStruct
         /// <summary>
         /// Eigenständiger Knoten: sein Solid wird nicht mit dem Vater verknüpft.
         /// </summary>
-        eAddNode = 3
+        eAddNode = 3,
+        eXOR = 4
     }
 }

@@ -899,7 +899,7 @@ namespace Brivelin.AECPlus.BatiRoof
 				index++;
 		
 				//Schnittpunkt Hilfsgerade - Schnittgerade
-				if(L2.IntersectLine(Lpur1, v)!= Line2.IntersectLineResult.DontIntersect)
+				if(L2.IntersectLine(Lpur1, v)!= Line2.IntersectLineResult.None)
 				{
 					verts[index] = new Vector2(v);
 					index++;
@@ -907,7 +907,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			}
 			else
 			{
-				if(L1.IntersectLine(Lpur1, v)!= Line2.IntersectLineResult.DontIntersect)
+				if(L1.IntersectLine(Lpur1, v)!= Line2.IntersectLineResult.None)
 				{
 					verts[index] = new Vector2(v);
 					index++;
@@ -921,7 +921,7 @@ namespace Brivelin.AECPlus.BatiRoof
 				LinfPur.p1.y = infpur.SuppHeight;
 				LinfPur.p2.x = LinfPur.p1.x - Rafter.Height * Util.Sin(Pitch);
 				LinfPur.p2.y = LinfPur.p1.y + Rafter.Height * Util.Cos(Pitch);
-				if(Lpur1.IntersectLine(LinfPur, v) != Line2.IntersectLineResult.DontIntersect)
+				if(Lpur1.IntersectLine(LinfPur, v) != Line2.IntersectLineResult.None)
 				{
 					if(L2.Length > 0.00001)
 					{
@@ -930,7 +930,7 @@ namespace Brivelin.AECPlus.BatiRoof
 						if(verts[index-1].x > v.x - 0.001)// Last intersection is too close to eave line
 						{
 							Lpur1.CreateParallel(dHeight, Lpur1);
-							if(L2.IntersectLine(Lpur1, v) != Line2.IntersectLineResult.DontIntersect)
+							if(L2.IntersectLine(Lpur1, v) != Line2.IntersectLineResult.None)
 							{
 								verts[index-1] = new Vector2(v);
 							}
@@ -948,7 +948,7 @@ namespace Brivelin.AECPlus.BatiRoof
 					// Restores the underside and adds the notch's far corner, so the outline steps
 					// down again.
 					Lpur1.CreateParallel(dHeight, Lpur1);
-					if(Lpur1.IntersectLine(LinfPur, v) != Line2.IntersectLineResult.DontIntersect)
+					if(Lpur1.IntersectLine(LinfPur, v) != Line2.IntersectLineResult.None)
 					{
 						verts[index] = new Vector2(v);
 						index++;
@@ -998,13 +998,13 @@ namespace Brivelin.AECPlus.BatiRoof
 				Lpur2 = new Line2(sw, 0, sw, 100);
 			}
 			
-			if(Lpur1.IntersectLine(Lpur2, v)!= Line2.IntersectLineResult.DontIntersect)
+			if(Lpur1.IntersectLine(Lpur2, v)!= Line2.IntersectLineResult.None)
 			{
 				verts[index] = new Vector2(v);
 				index++;
 			}
 
-			if(Lcr1.IntersectLine(Lpur2, v) != Line2.IntersectLineResult.DontIntersect)
+			if(Lcr1.IntersectLine(Lpur2, v) != Line2.IntersectLineResult.None)
 			{
 				verts[index] = new Vector2(v);
 				index++;
@@ -1031,10 +1031,10 @@ namespace Brivelin.AECPlus.BatiRoof
 			 
 				//Schnittpunkt CR(Achse) Abschnittslinie 1
 				
-				if(dropCR_1.IntersectLine(dropLine3, vDoubCR_0) == Line2.IntersectLineResult.DontIntersect)
+				if(dropCR_1.IntersectLine(dropLine3, vDoubCR_0) == Line2.IntersectLineResult.None)
 					return false;
 				//Schnittpunkt CR(Achse) Abschnittslinie 2
-				if(dropCR_2.IntersectLine(dropLine3, vDoubCR_1) == Line2.IntersectLineResult.DontIntersect)
+				if(dropCR_2.IntersectLine(dropLine3, vDoubCR_1) == Line2.IntersectLineResult.None)
 					return false;
 				
 				//Kontur mit 4 Eckpunkten neu aufstellen
@@ -1089,14 +1089,14 @@ namespace Brivelin.AECPlus.BatiRoof
 			Line2 dropLine3 = new Line2(LayerDistance + mDoubleRoofGroundDistance, 0, LayerDistance + mDoubleRoofGroundDistance, 100);
 			 
 			//Schnittpunkt CR(Achse) Abschnittslinie 1
-			if(dropCR_2.IntersectLine(dropLine3, v2) == Line2.IntersectLineResult.DontIntersect)
+			if(dropCR_2.IntersectLine(dropLine3, v2) == Line2.IntersectLineResult.None)
 				return false;
 			dropLine3.p1 = v2;
 			// Direction perpendicular to the slope, starting at v2. It is assigned as an absolute
 			// point, not added to p1.
 			dropLine3.p2.x = -100.0 * Util.Sin(this.Pitch);
 			dropLine3.p2.y = 100.0 * Util.Cos(this.Pitch);
-			if(dropCR_1.IntersectLine(dropLine3, v1) == Line2.IntersectLineResult.DontIntersect)
+			if(dropCR_1.IntersectLine(dropLine3, v1) == Line2.IntersectLineResult.None)
 				return false;
 			
 			//Kontur mit 4 Eckpunkten neu aufstellen
@@ -1439,10 +1439,10 @@ namespace Brivelin.AECPlus.BatiRoof
  			L1 = (ParentSection.RoofCreases[CreaseIndex - 1] as Crease).GetCreaseLine(eDirectionLineRefPoint.ePrevCreaseIntersectPoint, false);
  			L2 = GetCreaseLine(refPoint, false);
 
- 			if (L2.IntersectLine(L1, L4) == Line2.IntersectLineResult.DontIntersect)
+ 			if (L2.IntersectLine(L1, L4) == Line2.IntersectLineResult.None)
  				return;
  			L3 = new Line2(L4.x - Projection, 100, L4.x - Projection, -100);		
- 			if (L2.IntersectLine(L3, L5) == Line2.IntersectLineResult.DontIntersect)
+ 			if (L2.IntersectLine(L3, L5) == Line2.IntersectLineResult.None)
  				return;
 
 			EavesHeight = L5.y;
@@ -1473,9 +1473,9 @@ namespace Brivelin.AECPlus.BatiRoof
  			Line2 L2 = GetCreaseLine(eDirectionLineRefPoint.eEavePoint, false);
  			Vector2 P1 = new Vector2();
  			Line2 L3 = new Line2(0, EavesHeight, 1, EavesHeight);
- 			if (L2.IntersectLine(L1, P2) == Line2.IntersectLineResult.DontIntersect)
+ 			if (L2.IntersectLine(L1, P2) == Line2.IntersectLineResult.None)
  				return;
- 			if (L2.IntersectLine(L3, P1) == Line2.IntersectLineResult.DontIntersect)
+ 			if (L2.IntersectLine(L3, P1) == Line2.IntersectLineResult.None)
  				return;
  			double dprojection = P2.x - P1.x;
  			if (!(ParentSection as Section).AutoSectionWidth)
@@ -1515,7 +1515,7 @@ namespace Brivelin.AECPlus.BatiRoof
  			{
  				theLine = (ParentSection.RoofCreases[CreaseIndex - 1] as Crease).GetCreaseLine(eDirectionLineRefPoint.ePrevCreaseIntersectPoint, true);
  			}
- 			if (creaseLine.IntersectLine(theLine, PSek) == Line2.IntersectLineResult.DontIntersect)// no output line found
+ 			if (creaseLine.IntersectLine(theLine, PSek) == Line2.IntersectLineResult.None)// no output line found
  				return;
  			dHorizontalDis = PSek.x - InfPurlin.GroundDist;
  			dVerticalDis = PSek.y - (InfPurlin.SuppHeight + InfPurlin.Size.y);

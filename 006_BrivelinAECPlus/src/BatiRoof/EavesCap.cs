@@ -264,20 +264,20 @@ namespace Brivelin.AECPlus.BatiRoof {
                         larrLineList4.p2.y = larrLineList4.p1.y + 1.0 * Util.Sin(dRasterCutAngle);
                         larrPointList[n] = new Vector2(larrLineList3.p2);
                         n++;
-                        if (larrLineList4.IntersectLine(spikeLine, tmpLn3Start) != Line2.IntersectLineResult.eNone) {
+                        if (larrLineList4.IntersectLine(spikeLine, tmpLn3Start) != Line2.IntersectLineResult.None) {
                             larrPointList[n] = new Vector2(tmpLn3Start);
                             n++;
                         }
                     }
                     else {
-                        if (larrLineList3.IntersectLine(spikeLine, tmpLn3Start) != Line2.IntersectLineResult.eNone) {
+                        if (larrLineList3.IntersectLine(spikeLine, tmpLn3Start) != Line2.IntersectLineResult.None) {
                             larrPointList[n] = new Vector2(tmpLn3Start);
                             n++;
                         }
                     }
                 }
                 else {
-                    if (larrLineList3.IntersectLine(spikeLine, tmpLn3Start) != Line2.IntersectLineResult.eNone) {
+                    if (larrLineList3.IntersectLine(spikeLine, tmpLn3Start) != Line2.IntersectLineResult.None) {
                         larrPointList[n] = new Vector2(tmpLn3Start);
                         n++;
                     }
@@ -300,11 +300,11 @@ namespace Brivelin.AECPlus.BatiRoof {
                     var larrLn5End = LayerDistance + SectionWidth - RafterRidgeCutProjection;
                     larrLineList5 = new Line2(larrLn5End, 0.0, larrLn5End, 100.0);
                 }
-                if (spikeLine.IntersectLine(larrLineList5, tmpLn3Start) != Line2.IntersectLineResult.eNone) {
+                if (spikeLine.IntersectLine(larrLineList5, tmpLn3Start) != Line2.IntersectLineResult.None) {
                     larrPointList[n] = new Vector2(tmpLn3Start);
                     n++;
                 }
-                if (cMember.IntersectLine(larrLineList5, tmpLn3Start) != Line2.IntersectLineResult.eNone) {
+                if (cMember.IntersectLine(larrLineList5, tmpLn3Start) != Line2.IntersectLineResult.None) {
                     larrPointList[n] = new Vector2(tmpLn3Start);
                     n++;
                 }
@@ -341,7 +341,7 @@ namespace Brivelin.AECPlus.BatiRoof {
                 var cMember = GetCreaseLine(eDirectionLineRefPoint.eWallPoint, false);
                 var creaseOutsideWall = ParentCrease.GetCreaseLine(eDirectionLineRefPoint.eWallPoint, false);
                 var creaseWallIntersection = new Vector2();
-                if (cMember.IntersectLine(creaseOutsideWall, creaseWallIntersection) != Line2.IntersectLineResult.eNone) {
+                if (cMember.IntersectLine(creaseOutsideWall, creaseWallIntersection) != Line2.IntersectLineResult.None) {
                     SectionWidth = creaseWallIntersection.x;
                 }
                 else {
@@ -360,7 +360,7 @@ namespace Brivelin.AECPlus.BatiRoof {
             // tell that case apart from a real hit at the origin.
             var creaseEaveIntersection = new Vector2();
             var correspondingCrease = GetCreaseLine(eDirectionLineRefPoint.eEavePoint, false);
-            if (ParentCrease.GetCreaseLine(eDirectionLineRefPoint.eEavePoint, false).IntersectLine(correspondingCrease, creaseEaveIntersection) != Line2.IntersectLineResult.eNone)
+            if (ParentCrease.GetCreaseLine(eDirectionLineRefPoint.eEavePoint, false).IntersectLine(correspondingCrease, creaseEaveIntersection) != Line2.IntersectLineResult.None)
                 return creaseEaveIntersection;
             else return new Vector2(0.0, 0.0);
         }

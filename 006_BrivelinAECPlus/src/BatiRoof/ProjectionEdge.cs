@@ -254,7 +254,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			// height down to the shifted edge line.
 			p1 = new Vector2(mDistanceBottom, roofHeight);	// In Richtung der Hauptlast
 			if (lineEdge.IntersectLine(new Geo2D.Line2(p1.x, 0, p1.x, 10),
-				p2) == Geo2D.Line2.IntersectLineResult.Coincident)
+				p2) == Geo2D.Line2.IntersectLineResult.None)
 				return false;
 
 			bolt1 = PairMath.CreateDrillSideView(p1.GetDistanceTo(p2), 0);
@@ -263,7 +263,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			// The second bolt sits mDistanceTop from the right end, at x = 0.3 with the defaults.
 			p1 = new Vector2(mLength - mDistanceTop, roofHeight);	// In Richtung der Hauptlast
 			if (lineEdge.IntersectLine(new Geo2D.Line2(p1.x, 0, p1.x, 10),
-				p2) == Geo2D.Line2.IntersectLineResult.Coincident)
+				p2) == Geo2D.Line2.IntersectLineResult.None)
 				return false;
 
 			bolt2 = PairMath.CreateDrillSideView(p1.GetDistanceTo(p2), 0);

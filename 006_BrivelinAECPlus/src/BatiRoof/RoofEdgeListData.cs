@@ -14,6 +14,7 @@ using Brivelin.PrilaZo.Configuration;
 using GarmeZo;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
+using CyUtil = Brivelin.PrilaZo;
 
 namespace Brivelin.AECPlus.BatiRoof
 {

@@ -18,6 +18,7 @@ using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.Common;
 using Brivelin.AECPlus.Elements.Roof;
 using Brivelin.AECPlus.NcStruct.CAM.Marking;
+using CyUtil = Brivelin.PrilaZo;
 
 namespace Brivelin.AECPlus.BatiRoof
 {

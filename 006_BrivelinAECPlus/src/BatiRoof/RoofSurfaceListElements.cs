@@ -224,7 +224,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                         // Only the part of the hole that overlaps the outside
                                         // region is highlighted. The outside picture is made only
                                         // when there is some outside region.
-                                        Poly2List combineOutPoly = Poly2Clipper.Clip(Poly2Clipper.OperationType.INTERSECTION, new Poly2Ex(geoPoly2List), outrPolys);
+                                        Poly2List combineOutPoly = Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, new Poly2Ex(geoPoly2List), outrPolys);
 
                                         Poly2List combinePolysHoleOutr = new Poly2List(ConvertToPoly2List(outrPolys, Color.White, Color.DarkGray));
                                         combinePolysHoleOutr.AddRange(ConvertToPoly2List(combineOutPoly, Color.Red));
@@ -239,7 +239,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                     {
                                         // Only the part of the hole that overlaps the inside
                                         // region is highlighted.
-                                        Poly2List combineInnPoly = Poly2Clipper.Clip(Poly2Clipper.OperationType.INTERSECTION, new Poly2Ex(geoPoly2List), innrPolys);
+                                        Poly2List combineInnPoly = Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, new Poly2Ex(geoPoly2List), innrPolys);
 
                                         Poly2List combinePolysHoleInner = new Poly2List(ConvertToPoly2List(innrPolys, Color.White, Color.DarkGray));
                                         combinePolysHoleInner.AddRange(ConvertToPoly2List(combineInnPoly, Color.Red));
@@ -501,7 +501,7 @@ namespace Brivelin.AECPlus.BatiRoof
                         int nIndex = 0;
                         foreach (Poly2 poly2 in holeList)
                         {
-                            Poly2List combinePolys = Poly2Clipper.Clip(Poly2Clipper.OperationType.INTERSECTION, poly, poly2);
+                            Poly2List combinePolys = Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, poly, poly2);
 
                             // A null clip result still advances nIndex, so the tags stay equal to
                             // each hole's position in holeList.
@@ -580,7 +580,7 @@ namespace Brivelin.AECPlus.BatiRoof
                         int nIndex = 0;
                         foreach (Poly2 poly2 in holeList)
                         {
-                            Poly2List combinePolys = Poly2Clipper.Clip(Poly2Clipper.OperationType.INTERSECTION, poly, poly2);
+                            Poly2List combinePolys = Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, poly, poly2);
 
                             if (combinePolys == null)
                             {
@@ -657,7 +657,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 {
                                     // The part of the roof face inside the storey outline. An
                                     // empty face or outline gives an empty list.
-                                    Poly2List polys = Poly2Clipper.Clip(Poly2Clipper.OperationType.INTERSECTION, new Poly2Ex(pPoly), pList);
+                                    Poly2List polys = Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, new Poly2Ex(pPoly), pList);
                                     if (polys != null)
                                     {
                                         listPolys.AddRange(polys);
@@ -673,7 +673,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 if (pList.Count > 0)
                                 {
                                     // The part of the roof face outside the storey outline.
-                                    Poly2List polys = Poly2Clipper.Clip(Poly2Clipper.OperationType.DIFFERENCE, new Poly2Ex(pPoly), pList);
+                                    Poly2List polys = Poly2Clipper.Clip(Poly2Clipper.OperationType.Difference, new Poly2Ex(pPoly), pList);
                                     if (polys != null)
                                     {
                                         listPolys.AddRange(polys);

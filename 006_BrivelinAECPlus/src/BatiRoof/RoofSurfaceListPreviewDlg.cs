@@ -13,6 +13,7 @@ using GarmeZo;
 using Brivelin.CyAEC;
 using Brivelin.PrilaZo;
 using Infragistics.Win.UltraWinListView;
+using CyUtil = Brivelin.PrilaZo;
 
 namespace Brivelin.AECPlus.BatiRoof
 {

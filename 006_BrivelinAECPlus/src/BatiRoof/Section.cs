@@ -273,7 +273,7 @@ namespace Brivelin.AECPlus.BatiRoof
 					// its segment; the others only for a true intersection or identical overlap.
 					if (L.Equals(LastCrease))
 						return L;
-					if (r == Line2.IntersectLineResult.Intersection || r == Line2.IntersectLineResult.ParallelIdentical)
+					if (r == Line2.IntersectLineResult.InsideBoth || r == Line2.IntersectLineResult.None)
 						return L;
 				}
 			}

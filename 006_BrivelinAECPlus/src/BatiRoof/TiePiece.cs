@@ -435,7 +435,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
 				// If the parent and opposite roof lines are parallel, no cross-section can be
 				// formed and no polygon is returned. The drill lists are then left untouched.
-				if(lineParent.IntersectLine(lineOpposite, new Vector2()) == Line2.IntersectLineResult.nowhere)
+				if(lineParent.IntersectLine(lineOpposite, new Vector2()) == Line2.IntersectLineResult.None)
 					return null;
 
 				Line2 lineSection = new Line2(0.0, mSupportHeight, 100.0, mSupportHeight);
@@ -602,16 +602,16 @@ namespace Brivelin.AECPlus.BatiRoof
 				Vector2 d = new Vector2();
 
 				// Intersection with rafter top
-				if(lineSection.IntersectLine(lineRafterTop, a) == Line2.IntersectLineResult.nowhere)
+				if(lineSection.IntersectLine(lineRafterTop, a) == Line2.IntersectLineResult.None)
 					return false;
 				// Intersection with rafter bottom
-				if(lineSection.IntersectLine(lineRafterBottom, b) == Line2.IntersectLineResult.nowhere)
+				if(lineSection.IntersectLine(lineRafterBottom, b) == Line2.IntersectLineResult.None)
 					return false;
 				// Intersection with rafter top
-				if(lineSectionToHeight.IntersectLine(lineRafterTop, c) == Line2.IntersectLineResult.nowhere)
+				if(lineSectionToHeight.IntersectLine(lineRafterTop, c) == Line2.IntersectLineResult.None)
 					return false;
 				// Intersection with rafter bottom
-				if(lineSectionToHeight.IntersectLine(lineRafterBottom, d) == Line2.IntersectLineResult.nowhere)
+				if(lineSectionToHeight.IntersectLine(lineRafterBottom, d) == Line2.IntersectLineResult.None)
 					return false;				
 
 				// The drill centre is where the diagonals of the overlap between rafter and tie
@@ -621,7 +621,7 @@ namespace Brivelin.AECPlus.BatiRoof
 				Line2 lineRight = new Line2(b.x, b.y, c.x, c.y);
 				Vector2 e = new Vector2();
 
-				if(lineLeft.IntersectLine(lineRight, e) == Line2.IntersectLineResult.nowhere)
+				if(lineLeft.IntersectLine(lineRight, e) == Line2.IntersectLineResult.None)
 					return false;
 
 				// The hole is always drawn at 0.025, whatever mDrillDiameterRafter holds.

@@ -10,6 +10,7 @@ namespace Brivelin.AECPlus.SteelWork
 	using Brivelin.PrilaZo;
 	using Brivelin.CyMath.Collections;
 	using Brivelin.AECPlus.Elements.Beams;
+	using CyUtil = Brivelin.PrilaZo;
 
 	public class SectionalGirder 
 	{

@@ -16,6 +16,7 @@ using Infragistics.Win;
 using Infragistics.Win.UltraWinEditors;
 using Brivelin.AECPlus.Elements.Common;
 using System.Runtime.Serialization;
+using CyUtil = Brivelin.PrilaZo;
 
 namespace Brivelin.AECPlus.Elements.Beams
 {

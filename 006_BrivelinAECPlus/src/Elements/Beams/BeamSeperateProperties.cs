@@ -13,6 +13,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Security.Permissions;
 using System.Windows.Forms;
+using CyUtil = Brivelin.PrilaZo;
 
 namespace Brivelin.AECPlus.Elements.Beams
 {

@@ -1,5 +1,6 @@
 using System;
 using Brivelin.PrilaZo; // for Logger and Error
+using CyUtil = Brivelin.PrilaZo;
 
 namespace Brivelin.AECPlus.Elements.Common
 {

@@ -5,6 +5,7 @@ using System.Collections.Generic;
 using System.Diagnostics;
 using System.Windows.Forms;
 using System.Xml;
+using CyUtil = Brivelin.PrilaZo;
 
 namespace Brivelin.AECPlus.Elements.Common
 {

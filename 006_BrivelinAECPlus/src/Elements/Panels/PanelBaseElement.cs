@@ -811,7 +811,7 @@ namespace Brivelin.AECPlus.Elements.Panels
                                             int p1 = kpoints.Add(mmat.MultPoint(new Vector3(-offset + height, 0, 0)));
 
                                             NcNode baseNode = node.CreateBeamNode(true, StringRes.strHole, mmat, height, kpoints, poly, 1);
-                                            baseNode.BooleanOperation = eBooleanOperation.boDifference;
+                                            baseNode.BooleanOperation = eBooleanOperation.eDifference;
                                             baseNode.Typ = 9501;
                                         }
                                     }

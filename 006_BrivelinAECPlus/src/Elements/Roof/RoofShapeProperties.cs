@@ -13,6 +13,7 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Renderer;
+using CyUtil = Brivelin.PrilaZo;
 
 namespace Brivelin.AECPlus.Elements.Roof
 {

@@ -36,7 +36,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Birdmouths
                 index = supSolid.Movements.Add(new NcMovementRotationGRAD(A.SL.L(199122), A.SL.L(199509), A.SL.L(207247)));
                 index = supSolid.Movements.Add(new NcMovementTranslation(A.SL.L(207350), A.SL.L(199122), A.SL.L(199122)));
                 // The second solid is united with the first rather than subtracted.
-                supSolid.BooleanOperation = eBooleanOperation.UNI_OP;
+                supSolid.BooleanOperation = eBooleanOperation.eUnion;
                 subNode.Solids.Add(supSolid);
                 index = supNode.Parameter.Add(new NcPara(A.SL.L(199787), (double)this.RL, null));
                 index = supNode.Parameter.Add(new NcPara(A.SL.L(207387), (double)this.location, null));
@@ -69,7 +69,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Birdmouths
                 index = subNode.Movements.Add(new NcMovementMirrow(A.SL.L(199296), A.SL.L(199122), A.SL.L(199122)));
                 index = subNode.Movements.Add(new NcMovementMirrow(A.SL.L(199122), A.SL.L(199296), A.SL.L(199122)));
                 index = subNode.Movements.Add(new NcMovementTranslation(A.SL.L(199122), A.SL.L(201096), A.SL.L(207535)));
-                subNode.BooleanOperation = eBooleanOperation.UNI_OP;
+                subNode.BooleanOperation = eBooleanOperation.eUnion;
                 supNode.Clients.Add(subNode);
                 return supNode;
             }

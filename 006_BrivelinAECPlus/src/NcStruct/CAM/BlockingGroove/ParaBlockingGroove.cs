@@ -107,7 +107,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.BlockingGroove
 
 					// This second body intersects the body before it rather than cutting, so the
 					// two bodies together shape the groove.
-					box.BooleanOperation=Brivelin.CyNcStruct.eBooleanOperation.iIntersect;
+					box.BooleanOperation=Brivelin.CyNcStruct.eBooleanOperation.eIntersection;
 					geomNC.Solids.Add(box);
 				}
 				
@@ -125,7 +125,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.BlockingGroove
 				geomNC.Parameter.Add(new Brivelin.CyNcStruct.NcPara(A.SL.L(199125),0.0, A.SL.L(202564)));//cross x 
 				geomNC.Parameter.Add(new Brivelin.CyNcStruct.NcPara(A.SL.L(199130),0.0, A.SL.L(199221)));//Y, default
 
-				geomNC.BooleanOperation=Brivelin.CyNcStruct.eBooleanOperation.iCut;
+				geomNC.BooleanOperation=Brivelin.CyNcStruct.eBooleanOperation.eDifference;
 
 				//Bearbeitung in MasterCam hängen
 				mastercam.Clients.Add(geomNC);

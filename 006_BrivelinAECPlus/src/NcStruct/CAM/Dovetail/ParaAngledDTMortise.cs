@@ -43,7 +43,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Dovetail
                 data.Movements.Add(new NcMovementTranslation(A.SL.L(206135), A.SL.L(199122), A.SL.L(206243)));
                 // The second dovetail is subtracted, so it removes material from the solid added
                 // before it rather than adding volume.
-                data.BooleanOperation = eBooleanOperation.Subtraction;
+                data.BooleanOperation = eBooleanOperation.eDifference;
                 int iData = node2.Solids.Add(data);
 
                 // A zero depth is replaced by the 0.028 default, and the field itself is changed
@@ -104,7 +104,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Dovetail
                 int iRotate2 = node2.Movements.Add(new NcMovementRotationGRAD(A.SL.L(199122), A.SL.L(199122), A.SL.L(206536)));
 
                 // The client intersects its solids with the beam.
-                node2.BooleanOperation = eBooleanOperation.Intersection;
+                node2.BooleanOperation = eBooleanOperation.eIntersection;
 
                 int iClient = node.Clients.Add(node2);
                 return node;

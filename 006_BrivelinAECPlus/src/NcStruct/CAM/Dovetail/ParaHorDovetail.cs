@@ -39,7 +39,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Dovetail
 
                 // Intersection keeps only the part of the dovetail that lies inside the brick
                 // added before it.
-                data.BooleanOperation = eBooleanOperation.Intersection;
+                data.BooleanOperation = eBooleanOperation.eIntersection;
                 node2.Solids.Add(data);
                 // A zero depth is replaced by the 0.028 default, and the field itself is changed
                 // before it is written as a parameter.
@@ -98,7 +98,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Dovetail
 
                 // The client is intersected as a whole, so only its shaped volume reaches later
                 // evaluation.
-                node2.BooleanOperation = eBooleanOperation.Intersection;
+                node2.BooleanOperation = eBooleanOperation.eIntersection;
                 int iClient = node.Clients.Add(node2);
                 return node;
             }

@@ -42,14 +42,14 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Dovetail
                 solids.Movements.Add(new NcMovementTranslation(A.SL.L(199122), A.SL.L(199122), A.SL.L(206840)));
                 // Both dovetails are subtracted from the brick. They share their dimension
                 // expressions except the fourth one, and are shifted by different translations.
-                solids.BooleanOperation = eBooleanOperation.Subtraction;
+                solids.BooleanOperation = eBooleanOperation.eDifference;
                 node2.Solids.Add(solids);
 
                 SolidDovetail data = new SolidDovetail(node2, A.SL.L(206594), A.SL.L(201209),
                     A.SL.L(206070), A.SL.L(206213), A.SL.L(206087),
                     A.SL.L(206230), A.SL.L(206811));
                 data.Movements.Add(new NcMovementTranslation(A.SL.L(199122), A.SL.L(199122), A.SL.L(206243)));
-                data.BooleanOperation = eBooleanOperation.Subtraction;
+                data.BooleanOperation = eBooleanOperation.eDifference;
                 node2.Solids.Add(data);
 
                 // A zero depth is replaced by the 0.028 default, and the field itself is changed
@@ -110,7 +110,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Dovetail
 
                 // The client is intersected as a whole, so only its shaped volume reaches later
                 // evaluation.
-                node2.BooleanOperation = eBooleanOperation.Intersection;
+                node2.BooleanOperation = eBooleanOperation.eIntersection;
                 int iClient = node.Clients.Add(node2);
                 return node;
             }

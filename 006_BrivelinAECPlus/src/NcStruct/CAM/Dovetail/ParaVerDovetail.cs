@@ -35,7 +35,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Dovetail
                 SolidDovetail data = new SolidDovetail(node2, A.SL.L(206594), A.SL.L(206611),
                     A.SL.L(206070), A.SL.L(206213), A.SL.L(206087), A.SL.L(206230), A.SL.L(199471));
                 // Intersection keeps only the part of the dovetail that lies inside the brick.
-                data.BooleanOperation = eBooleanOperation.Intersection;
+                data.BooleanOperation = eBooleanOperation.eIntersection;
                 node2.Solids.Add(data);
                 // A zero depth is replaced by the 0.028 default, and the field itself is changed
                 // before it is written as a parameter.
@@ -87,7 +87,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Dovetail
                 int iTranslate2 = node2.Movements.Add(new NcMovementTranslation(A.SL.L(199122), A.SL.L(201096), A.SL.L(201448)));
                 int iMirror = node2.Movements.Add(new NcMovementMirrow(A.SL.L(199296), A.SL.L(199122), A.SL.L(199122)));
 
-                node2.BooleanOperation = eBooleanOperation.Intersection;
+                node2.BooleanOperation = eBooleanOperation.eIntersection;
                 // Adding the client is the last step, so a node that fails before this point is
                 // never returned.
                 node.Clients.Add(node2);

@@ -33,7 +33,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Dovetail
                 // inside the child node.
                 SolidDovetail subSolid = new SolidDovetail(childNode, A.SL.L(206594), A.SL.L(199208), A.SL.L(206070), A.SL.L(206213), A.SL.L(206087), A.SL.L(206230), A.SL.L(206811));
                 index = subSolid.Movements.Add(new NcMovementTranslation(A.SL.L(199122), A.SL.L(199122), A.SL.L(206243)));
-                subSolid.BooleanOperation = eBooleanOperation.SUB_OP;
+                subSolid.BooleanOperation = eBooleanOperation.eDifference;
                 index = childNode.Solids.Add(subSolid);
                 // A depth of exactly zero is treated as unset and replaced by 0.028; this writes
                 // back to the field, so the default sticks for later calls.
@@ -68,7 +68,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Dovetail
                 index = childNode.Movements.Add(new NcMovementRotationGRAD(A.SL.L(199122), A.SL.L(199122), A.SL.L(199256)));
                 index = childNode.Movements.Add(new NcMovementTranslation(A.SL.L(199122), A.SL.L(207060), A.SL.L(206527)));
                 index = childNode.Movements.Add(new NcMovementMirrow(A.SL.L(199122), A.SL.L(201085), A.SL.L(199122)));
-                childNode.BooleanOperation = eBooleanOperation.UNI_OP;
+                childNode.BooleanOperation = eBooleanOperation.eUnion;
                 cncNode.Clients.Add(childNode);
                 return cncNode;
             }

@@ -48,7 +48,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Drilling
                     TrmpBhrgHeader_C_Zyld.Movements.Add(new NcMovementRotationGRAD(SL.L(199122), SL.L(199256), SL.L(199122)));
                     TrmpBhrgHeader_C_Zyld.Movements.Add(new NcMovementTranslation(SL.L(205620), SL.L(199122), SL.L(199122)));
                     TrmpBhrgHeader_C_Zyld.Movements.Add(new NcMovementRotationGRAD(SL.L(199122), SL.L(199256), SL.L(199122)));
-                    TrmpBhrgHeader_C_Zyld.BooleanOperation = eBooleanOperation.BO_SUB;
+                    TrmpBhrgHeader_C_Zyld.BooleanOperation = eBooleanOperation.eDifference;
                     C_TrmpBhrgHeader.Solids.Add(TrmpBhrgHeader_C_Zyld);
                 }
                 // Same threshold as above, so both countersink cylinders are always added or
@@ -61,7 +61,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Drilling
                     // Two translations in a row; their offsets add along the same axis.
                     TrmpBhrg_C_Zyld2.Movements.Add(new NcMovementTranslation(SL.L(205713), SL.L(199122), SL.L(199122)));
                     TrmpBhrg_C_Zyld2.Movements.Add(new NcMovementRotationGRAD(SL.L(199122), SL.L(199256), SL.L(199122)));
-                    TrmpBhrg_C_Zyld2.BooleanOperation = eBooleanOperation.BO_SUB;
+                    TrmpBhrg_C_Zyld2.BooleanOperation = eBooleanOperation.eDifference;
                     int i3 = C_TrmpBhrgHeader.Solids.Add(TrmpBhrg_C_Zyld2);
                 }
                 // Countersink types 1 and 2 store a depth of 0.0 in place of the entered hole
@@ -97,7 +97,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Drilling
                 C_TrmpBhrgHeader.Movements.Add(new NcMovementRotationGRAD(SL.L(199122), SL.L(199228), SL.L(199122)));
                 int i21 = C_TrmpBhrgHeader.Movements.Add(new NcMovementTranslation(SL.L(199122), SL.L(201096), SL.L(199122)));
                 // The header is a union, unlike the subtracting headers of the lap joints.
-                C_TrmpBhrgHeader.BooleanOperation = eBooleanOperation.BO_UNION;
+                C_TrmpBhrgHeader.BooleanOperation = eBooleanOperation.eUnion;
                 int i2 = C_TrmpBhrg.Clients.Add(C_TrmpBhrgHeader);
                 return C_TrmpBhrg;
             }

@@ -67,7 +67,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.HouseLapJoints
                 int ilMTBmMlDHhAwa = cncChild.Movements.Add(new NcMovementTranslation(A.SL.L(199122), A.SL.L(205234), A.SL.L(199122)));// "+(Main beam MargionLength/2)+(Height/2*Math::TAN((InnerAngle-90)*(dPi/180.0)*Mirrow Edge)", 0, 0
 
                 // Marks the child as a subtraction, so its body is cut away from the parent.
-                cncChild.BooleanOperation = eBooleanOperation.booleanSubtract;
+                cncChild.BooleanOperation = eBooleanOperation.eDifference;
                 // The child takes part only once it is added to the parent's clients.
                 cnc.Clients.Add(cncChild);
                 return cnc;

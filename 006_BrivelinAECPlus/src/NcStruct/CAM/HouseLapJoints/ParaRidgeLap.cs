@@ -50,7 +50,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.HouseLapJoints
                 C_Para1.Movements.Add(new NcMovementRotationGRAD(SL.L(199122), SL.L(205282), SL.L(199122)));
                 C_Para1.Movements.Add(new NcMovementRotationGRAD(SL.L(199122), SL.L(199122), SL.L(205309)));
                 // Subtracting this brick from the first one is what shapes the cut.
-                C_Para1.BooleanOperation = eBooleanOperation.BO_SUB;
+                C_Para1.BooleanOperation = eBooleanOperation.eDifference;
                 C_BeliHeader.Solids.Add(C_Para1);
                 // Parameters on the parent node hold the actual values of this instance.
                 int i1 = C_Beli.Parameter.Add(new NcPara(SL.L(199787), RL, null));
@@ -74,7 +74,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.HouseLapJoints
                 int i11 = C_BeliHeader.Parameter.Add(new NcPara(SL.L(202648), 0.0, SL.L(202778)));
                 int i12 = C_BeliHeader.Parameter.Add(new NcPara(SL.L(205360), 0.0, SL.L(205374)));
                 // The whole header result is subtracted from the beam.
-                C_BeliHeader.BooleanOperation = eBooleanOperation.BO_SUB;
+                C_BeliHeader.BooleanOperation = eBooleanOperation.eDifference;
                 C_Beli.Clients.Add(C_BeliHeader);
                 return C_Beli;
             }

@@ -84,7 +84,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                     // The mirror is always the last movement for every solid in this method.
                     // Because it follows every shift, it acts on the final placement of the solid.
                     oBrickKreuz.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                    oBrickKreuz.BooleanOperation = eBooleanOperation.Subtraction;
+                    oBrickKreuz.BooleanOperation = eBooleanOperation.eDifference;
                     int iKreuz1 = oClientK.Solids.Add(oBrickKreuz);
 
                     // Feed 0 is parallel feed. It adds two cylinders, one at each end of the
@@ -102,7 +102,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oZPlus.Movements.Add(new NcMovementTranslation("ParaDepth*10", " ParaDepth + ParaWid \n-(ParaProcessingLength + ParaDepth)/2", "-(ParaHigh + ParaDepth)*10 /2 - 0.5"));
                         oZPlus.Movements.Add(new NcMovementTranslation("0", "(ParaDepth + ParaWid - ParaProcessingLength/2) *10",  "-(ParaHigh/2 + ParaFeed*(ParaDepth-100)/2 +100)*10"));
                         oZPlus.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oZPlus.BooleanOperation = eBooleanOperation.Subtraction;
+                        oZPlus.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oZPlus); 
 
                         Solids.SolidZylinder oZMinus = new Solids.SolidZylinder(n, "ParaFeed=0", "0", "ParaDepth*10", "1"); 
@@ -110,7 +110,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oZMinus.Movements.Add(new NcMovementTranslation("ParaDepth*10 + ParaWid +\nParaProcessingLength", " ParaDepth + ParaWid \n-(ParaProcessingLength + ParaDepth)/2", "-(ParaHigh + ParaDepth)*10 /2 - 0.5"));
                         oZMinus.Movements.Add(new NcMovementTranslation("0", "(ParaDepth + ParaWid - ParaProcessingLength/2) *10",  "-(ParaHigh/2 + ParaFeed*(ParaDepth-100)/2 +100)*10"));
                         oZMinus.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oZMinus.BooleanOperation = eBooleanOperation.Subtraction;
+                        oZMinus.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oZMinus);
                     }
                     // Feed 1 is right-angle feed. It adds two bricks of thickness
@@ -133,7 +133,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oBrickD1.Movements.Add(new NcMovementRotationGRAD("-450", "0", "0"));
                         oBrickD1.Movements.Add(new NcMovementTranslation("0", "(ParaDepth + ParaWid - ParaProcessingLength/2) *10",  "-(ParaHigh/2 + ParaFeed*(ParaDepth-100)/2 +100)*10"));
                         oBrickD1.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oBrickD1.BooleanOperation = eBooleanOperation.Subtraction;
+                        oBrickD1.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oBrickD1);
                           
                         Brivelin.CyNcStruct.Solids.SolidBrick oBrickD2 = new Brivelin.CyNcStruct.Solids.SolidBrick(oClientK, "ChamferF_K", "10*SQRT(2)*ParaFeed", "ParaHigh*10", "ParaDepth  *SQRT(2)*10/2");
@@ -143,7 +143,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oBrickD2.Movements.Add(new NcMovementRotationGRAD("-450", "0", "0"));
                         oBrickD2.Movements.Add(new NcMovementTranslation("ParaDepth*10 + ParaWid +\nParaProcessingLength", "(ParaDepth + ParaWid - ParaProcessingLength/2) *10",  "-(ParaHigh/2 + ParaFeed*(ParaDepth-100)/2 +100)*10"));
                         oBrickD2.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oBrickD2.BooleanOperation = eBooleanOperation.Subtraction;
+                        oBrickD2.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oBrickD2);
                     }
                 }
@@ -160,7 +160,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                     oBrickKreuz.Movements.Add(new NcMovementTranslation("0", "-(ParaDepth+ParaWid)*10 - ParaHigh/2 -ParaProcessingLength/2*10", "-(ParaHigh/2 + ParaFeed*(ParaDepth-100)/2 +100)*10" ));
                     oBrickKreuz.Movements.Add(new NcMovementTranslation("0",  "(ParaWid+ParaDepth)*10 + (ParaHigh)/2+ParaDepth*10", "-(ParaHigh/2 + ParaFeed*(ParaDepth-100)/2 +100)*10" ));
                     oBrickKreuz.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                    oBrickKreuz.BooleanOperation = eBooleanOperation.Subtraction;
+                    oBrickKreuz.BooleanOperation = eBooleanOperation.eDifference;
                     int iKreuz2 = oClientK.Solids.Add(oBrickKreuz);
 
                     if (iFeed == 0 && dProcessingLength > 1e-05)
@@ -172,7 +172,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oXPlus.Movements.Add(new NcMovementTranslation("ParaDepth*10", "-10*(ParaHigh/2 + ParaDepth) -0.5*10", "-(ParaHigh + ParaDepth)*10 /2 - 0.5"));
                         oXPlus.Movements.Add(new NcMovementTranslation("0",  "(ParaWid+ParaDepth)*10 + (ParaHigh)/2+ParaDepth*10", "-(ParaHigh/2 + ParaFeed*(ParaDepth-100)/2 +100)*10"));
                         oXPlus.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oXPlus.BooleanOperation = eBooleanOperation.Subtraction;
+                        oXPlus.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oXPlus);
 
                         Solids.SolidZylinder oXMinus = new Solids.SolidZylinder(n, "ParaFeed=0", "0", "ParaDepth*10", "1"); 
@@ -180,7 +180,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oXMinus.Movements.Add(new NcMovementTranslation("ParaDepth*10 + ParaWid +\nParaProcessingLength", "-10*(ParaHigh/2 + ParaDepth) -0.5*10", "-(ParaHigh + ParaDepth)*10 /2 - 0.5"));
                         oXMinus.Movements.Add(new NcMovementTranslation("0", "(ParaWid+ParaDepth)*10 + (ParaHigh)/2+ParaDepth*10", "-(ParaHigh/2 + ParaFeed*(ParaDepth-100)/2 +100)*10"));
                         oXMinus.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oXMinus.BooleanOperation = eBooleanOperation.Subtraction;
+                        oXMinus.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oXMinus);
                     }
                     if (iFeed == 1 && dProcessingLength > 1e-05)
@@ -192,7 +192,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oBrickD1.Movements.Add(new NcMovementRotationGRAD("Winkel1 [1/10 Grad]", "0", "0"));
                         oBrickD1.Movements.Add(new NcMovementTranslation("0", "(ParaWid+ParaDepth)*10 + (ParaHigh)/2+ParaDepth*10", "-(ParaHigh/2 + ParaFeed*(ParaDepth-100)/2 +100)*10"));
                         oBrickD1.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oBrickD1.BooleanOperation = eBooleanOperation.Subtraction;
+                        oBrickD1.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oBrickD1);
 
                         Brivelin.CyNcStruct.Solids.SolidBrick oBrickD2 = new Brivelin.CyNcStruct.Solids.SolidBrick(oClientK, "ChamferF_K", "10*SQRT(2)*ParaFeed", "ParaHigh*10", "ParaDepth  *SQRT(2)*10/2");
@@ -202,7 +202,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oBrickD2.Movements.Add(new NcMovementRotationGRAD("Winkel1 [1/10 Grad]", "0", "0"));
                         oBrickD2.Movements.Add(new NcMovementTranslation("ParaDepth*10 + ParaWid +\nParaProcessingLength", "(ParaWid+ParaDepth)*10 + (ParaHigh)/2+ParaDepth*10", "-(ParaHigh/2 + ParaFeed*(ParaDepth-100)/2 +100)*10" ));
                         oBrickD2.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oBrickD2.BooleanOperation = eBooleanOperation.Subtraction;
+                        oBrickD2.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oBrickD2);
                     }
                 }
@@ -216,7 +216,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                     oBrickKreuz.Movements.Add(new NcMovementTranslation("0", "-(ParaDepth+ParaWid)*10 - ParaHigh/2 -ParaProcessingLength/2*10", "-(ParaWid/2 + ParaFeed*(ParaDepth-100)/2 + 100)*10"));
                     oBrickKreuz.Movements.Add(new NcMovementTranslation("0", "(ParaWid+ParaDepth)*10 + (ParaHigh)/2+ParaDepth*10", "-(ParaWid/2 + ParaFeed*(ParaDepth-100)/2 + 100)*10"));
                     oBrickKreuz.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                    oBrickKreuz.BooleanOperation = eBooleanOperation.Subtraction;
+                    oBrickKreuz.BooleanOperation = eBooleanOperation.eDifference;
                     int iKreuz3 = oClientK.Solids.Add(oBrickKreuz);
 
                     if (iFeed == 0 && dProcessingLength > 1e-05)
@@ -228,7 +228,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oYPlus.Movements.Add(new NcMovementTranslation("ParaDepth*10", "-10*(ParaHigh/2 + ParaDepth) -0.5*10", "0"));
                         oYPlus.Movements.Add(new NcMovementTranslation("0", "(ParaWid+ParaDepth)*10 + (ParaHigh)/2+ParaDepth*10", "-(ParaWid/2 + ParaFeed*(ParaDepth-100)/2 + 100)*10"));
                         oYPlus.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oYPlus.BooleanOperation = eBooleanOperation.Subtraction;
+                        oYPlus.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oYPlus);
 
                         Solids.SolidZylinder oYMinus = new Solids.SolidZylinder(n, "ParaFeed=0", "0", "ParaDepth*10", "1"); 
@@ -236,7 +236,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oYMinus.Movements.Add(new NcMovementTranslation("ParaDepth*10 + ParaWid +\nParaProcessingLength", "-10*(ParaHigh/2 + ParaDepth) -0.5*10", "0"));
                         oYMinus.Movements.Add(new NcMovementTranslation("0", "(ParaWid+ParaDepth)*10 + (ParaHigh)/2+ParaDepth*10", "-(ParaWid/2 + ParaFeed*(ParaDepth-100)/2 + 100)*10"));
                         oYMinus.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oYMinus.BooleanOperation = eBooleanOperation.Subtraction;
+                        oYMinus.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oYMinus);
                     }
                     if (iFeed == 1 && dProcessingLength > 1e-05)
@@ -250,7 +250,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oBrickD1.Movements.Add(new NcMovementRotationGRAD("1800", "0", "0"));
                         oBrickD1.Movements.Add(new NcMovementTranslation("0", "(ParaWid+ParaDepth)*10 + (ParaHigh)/2+ParaDepth*10", "-(ParaWid/2 + ParaFeed*(ParaDepth-100)/2 + 100)*10"));
                         oBrickD1.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oBrickD1.BooleanOperation = eBooleanOperation.Subtraction;
+                        oBrickD1.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oBrickD1);
 
                         Brivelin.CyNcStruct.Solids.SolidBrick oBrickD2 = new Brivelin.CyNcStruct.Solids.SolidBrick(oClientK, "ChamferF_K", "10*SQRT(2)*ParaFeed", "ParaHigh*10", "ParaDepth  *SQRT(2)*10/2");
@@ -260,7 +260,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oBrickD2.Movements.Add(new NcMovementRotationGRAD("1800", "0", "0"));
                         oBrickD2.Movements.Add(new NcMovementTranslation("ParaDepth*10 + ParaWid +\nParaProcessingLength", "(ParaWid+ParaDepth)*10 + (ParaHigh)/2+ParaDepth*10", "-(ParaWid/2 + ParaFeed*(ParaDepth-100)/2 + 100)*10"));
                         oBrickD2.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oBrickD2.BooleanOperation = eBooleanOperation.Subtraction;
+                        oBrickD2.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oBrickD2);
                     }
                 }
@@ -272,7 +272,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                     oBrickKreuz.Movements.Add(new NcMovementTranslation("0", "-(ParaDepth + ParaWid - ParaProcessingLength/2) *10", "-(ParaWid/2 + ParaFeed*(ParaDepth-100)/2 + 100)*10" ));
                     oBrickKreuz.Movements.Add(new NcMovementTranslation("0", "(ParaDepth + ParaWid - ParaProcessingLength/2) *10", "-(ParaWid/2 + ParaFeed*(ParaDepth-100)/2 + 100)*10"));
                     oBrickKreuz.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                    oBrickKreuz.BooleanOperation = eBooleanOperation.Subtraction;
+                    oBrickKreuz.BooleanOperation = eBooleanOperation.eDifference;
                     int iKreuz4 = oClientK.Solids.Add(oBrickKreuz);
 
                     if (iFeed == 0 && dProcessingLength > 1e-05)
@@ -282,7 +282,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oMinusX.Movements.Add(new NcMovementTranslation("ParaDepth*10", " ParaDepth + ParaWid \n-(ParaProcessingLength + ParaDepth)/2", "0" ));
                         oMinusX.Movements.Add(new NcMovementTranslation("0", "(ParaDepth + ParaWid - ParaProcessingLength/2) *10", "-(ParaWid/2 + ParaFeed*(ParaDepth-100)/2 + 100)*10" ));
                         oMinusX.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oMinusX.BooleanOperation = eBooleanOperation.Subtraction;
+                        oMinusX.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oMinusX);
 
                         Solids.SolidZylinder oPlusX = new Solids.SolidZylinder(n, "ParaFeed=0", "0", "ParaDepth*10", "1"); 
@@ -290,7 +290,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oPlusX.Movements.Add(new NcMovementTranslation("ParaDepth*10 + ParaWid +\nParaProcessingLength", " ParaDepth + ParaWid \n-(ParaProcessingLength + ParaDepth)/2", "0"));
                         oPlusX.Movements.Add(new NcMovementTranslation("0", "(ParaDepth + ParaWid - ParaProcessingLength/2) *10", "-(ParaWid/2 + ParaFeed*(ParaDepth-100)/2 + 100)*10"  ));
                         oPlusX.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oPlusX.BooleanOperation = eBooleanOperation.Subtraction;
+                        oPlusX.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oPlusX);
                     }
                     if (iFeed == 1 && dProcessingLength > 1e-05)
@@ -303,7 +303,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oBrickD1.Movements.Add(new NcMovementRotationGRAD("900", "0", "0"));
                         oBrickD1.Movements.Add(new NcMovementTranslation("0", "(ParaDepth + ParaWid - ParaProcessingLength/2) *10", "-(ParaWid/2 + ParaFeed*(ParaDepth-100)/2 + 100)*10"));
                         oBrickD1.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oBrickD1.BooleanOperation = eBooleanOperation.Subtraction;
+                        oBrickD1.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oBrickD1);
 
                         Brivelin.CyNcStruct.Solids.SolidBrick oBrickD2 = new Brivelin.CyNcStruct.Solids.SolidBrick(oClientK, "ChamferF_K", "10*SQRT(2)*ParaFeed", "ParaHigh*10", "ParaDepth  *SQRT(2)*10/2");
@@ -313,7 +313,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
                         oBrickD2.Movements.Add(new NcMovementRotationGRAD("900", "0", "0"));
                         oBrickD2.Movements.Add(new NcMovementTranslation("ParaDepth*10 + ParaWid +\nParaProcessingLength", "(ParaDepth + ParaWid - ParaProcessingLength/2) *10", "-(ParaWid/2 + ParaFeed*(ParaDepth-100)/2 + 100)*10"));
                         oBrickD2.Movements.Add(new NcMovementMirrow("Winkel2 [1/10 Grad]", "0", "0"));
-                        oBrickD2.BooleanOperation = eBooleanOperation.Subtraction;
+                        oBrickD2.BooleanOperation = eBooleanOperation.eDifference;
                         oClientK.Solids.Add(oBrickD2);
                     }
                 }
@@ -341,7 +341,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LengthProcessing
 
                 // The whole client node subtracts from its parent, and so does each solid inside
                 // it.
-                oClientK.BooleanOperation = eBooleanOperation.Subtraction;
+                oClientK.BooleanOperation = eBooleanOperation.eDifference;
                 // The client node is attached to n only after all its solids and parameters are
                 // filled in. The shortened lengths and the Add indices kept above are not used
                 // after this point.

@@ -46,7 +46,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LogJoinery
 
                 //Wood Removal
                 SolidBrick bsWood = new SolidBrick(pNcBase, "SolidBrick", "LOC_X", "dWidthTopBott", "dSideWidth");
-                bsWood.BooleanOperation = eBooleanOperation.Sub;
+                bsWood.BooleanOperation = eBooleanOperation.eDifference;
                 iT1 = pNcBase.Solids.Add(bsWood);
 
                 // Both cuts use dTopDepth as their size, so dBottDepth changes only the stored
@@ -60,7 +60,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LogJoinery
                     topSolid.Movements.Add(new NcMovementTranslation("LOC_X-dTopDepth", "LOC_Y - dWidthTopBott/2", "dHouseDepth"));
                 else if (iShoulder == 2)
                     topSolid.Movements.Add(new NcMovementTranslation("-dTopDepth", "LOC_Y - dWidthTopBott/2", "dHouseDepth"));
-                topSolid.BooleanOperation = eBooleanOperation.Sub;
+                topSolid.BooleanOperation = eBooleanOperation.eDifference;
                 iT1 = pNcBase.Solids.Add(topSolid);
 
                 SolidBrick bottSolid = new SolidBrick(pNcBase, "SolidBrick", "dTopDepth", "dWidthTopBott", "dSideWidth");
@@ -70,7 +70,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LogJoinery
                     bottSolid.Movements.Add(new NcMovementTranslation("-dTopDepth", "LOC_Y+dWidthTopBott/2", "dHouseDepth"));
                 else if (iShoulder == 2)
                     bottSolid.Movements.Add(new NcMovementTranslation("LOC_X-dTopDepth", "LOC_Y+dWidthTopBott/2", "dHouseDepth"));
-                bottSolid.BooleanOperation = eBooleanOperation.Sub;
+                bottSolid.BooleanOperation = eBooleanOperation.eDifference;
                 iT1 = pNcBase.Solids.Add(bottSolid);
 
                 int iPara = pNcNode.Parameter.Add(new NcPara("dWidthTopBott", this.dWidthTopBott));
@@ -94,7 +94,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LogJoinery
                 iPara = pNcBase.Parameter.Add(new NcPara("dHouseDepth", 0, "LOC_Y"));
                 iPara = pNcBase.Parameter.Add(new NcPara("dShoulder", 0, "dWidthTopBott"));
 
-                pNcBase.BooleanOperation = eBooleanOperation.Add;
+                pNcBase.BooleanOperation = eBooleanOperation.eUnion;
 
                 iPara = pNcNode.Clients.Add(pNcBase);
                 return pNcNode;

@@ -33,7 +33,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.MortiseTenon
 				Brivelin.AECPlus.NcStruct.Solids.SolidTenon tenon=new Brivelin.AECPlus.NcStruct.Solids.SolidTenon(geomNC,A.SL.L(199303),A.SL.L(202937),A.SL.L(203064),A.SL.L(199208),sMs); //RL X DT X BT X Truncated Ends
 				tenon.Movements.Add(new Brivelin.CyNcStruct.NcMovementTranslation(A.SL.L(202787),A.SL.L(199122),A.SL.L(203079))); 
 
-				tenon.BooleanOperation=Brivelin.CyNcStruct.eBooleanOperation.iIntersect;
+				tenon.BooleanOperation=Brivelin.CyNcStruct.eBooleanOperation.eIntersection;
 				geomNC.Solids.Add(tenon);
 
 				//Bearbeitung erzeugen
@@ -69,7 +69,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.MortiseTenon
 
 				// Unlike the other operations, the whole geometry node intersects rather than
 				// cuts.
-				geomNC.BooleanOperation=Brivelin.CyNcStruct.eBooleanOperation.iIntersect ;
+				geomNC.BooleanOperation=Brivelin.CyNcStruct.eBooleanOperation.eIntersection ;
 				//Bearbeitung in MasterCam hängen
 				mastercam.Clients.Add(geomNC);
 				//---------------------

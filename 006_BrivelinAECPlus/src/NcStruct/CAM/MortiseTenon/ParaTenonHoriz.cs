@@ -39,7 +39,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.MortiseTenon
 				tenon.Movements.Add(new Brivelin.CyNcStruct.NcMovementTranslation(A.SL.L(202787),A.SL.L(199122),A.SL.L(203301))); //Verschieben 
 				// The tenon body is cut from the plank, the reverse of the end mortise, which
 				// intersects.
-				tenon.BooleanOperation=Brivelin.CyNcStruct.eBooleanOperation.iCut;
+				tenon.BooleanOperation=Brivelin.CyNcStruct.eBooleanOperation.eDifference;
 				geomNC.Solids.Add(tenon);
 
 				//Bearbeitung erzeugen
@@ -75,7 +75,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.MortiseTenon
 				geomNC.Movements.Add(new Brivelin.CyNcStruct.NcMovementMirrow(A.SL.L(199296),A.SL.L(199122),A.SL.L(199122))); 
 				geomNC.Movements.Add(new Brivelin.CyNcStruct.NcMovementTranslation(A.SL.L(199122),A.SL.L(201096),A.SL.L(199122))); //Verschieben Tiefe 0,kys,0
 
-				geomNC.BooleanOperation=Brivelin.CyNcStruct.eBooleanOperation.iCut;
+				geomNC.BooleanOperation=Brivelin.CyNcStruct.eBooleanOperation.eDifference;
 				//Bearbeitung an Block hängen
 				mastercam.Clients.Add(geomNC);
 			

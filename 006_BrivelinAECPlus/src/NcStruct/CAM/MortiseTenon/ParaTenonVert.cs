@@ -41,7 +41,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.MortiseTenon
                 // those names must exist as parameters when the node is evaluated.
                 SolidTenon sbT = new SolidTenon(pNcBase, "SolidTenon", "LOC_X-1.5", "LOC_Y+dWidth", "dBeam", form);
                 int iT4 = sbT.Movements.Add(new NcMovementTranslation("Pos", "0", "LOC_Z"));
-                sbT.BooleanOperation = eBooleanOperation.Add;
+                sbT.BooleanOperation = eBooleanOperation.eUnion;
                 pNcBase.Solids.Add(sbT);
 
                 // Parameter names here must match the names used inside the solid and movement
@@ -77,7 +77,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.MortiseTenon
                 pNcBase.Movements.Add(new NcMovementRotationGRAD("0", "0", "0"));
                 pNcBase.Movements.Add(new NcMovementMirrow("AlignMirrow", "0", "0"));
                 iNc = pNcBase.Movements.Add(new NcMovementTranslation("0", "LOC_Z", "0"));
-                pNcBase.BooleanOperation = eBooleanOperation.Add;
+                pNcBase.BooleanOperation = eBooleanOperation.eUnion;
                 pNcNode.Clients.Add(pNcBase);
                 return pNcNode;
             }

@@ -39,7 +39,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.MortiseTenon
                 SolidTenon sbT = new SolidTenon(pNcBase, "SolidTenon", "LOC_X-1.5", "LOC_Y+dWidth", "dBeam", form);
                 int iT4 = sbT.Movements.Add(new NcMovementTranslation("Pos", "0", "LOC_Z"));
                 // Sub removes the tenon shape from the brick instead of adding it.
-                sbT.BooleanOperation = eBooleanOperation.Sub;
+                sbT.BooleanOperation = eBooleanOperation.eDifference;
                 iT1 = pNcBase.Solids.Add(sbT);
 
                 int iPara = 0;
@@ -69,7 +69,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.MortiseTenon
                 pNcBase.Movements.Add(new NcMovementMirrow("AlignMirrow", "0", "0"));
                 pNcBase.Movements.Add(new NcMovementTranslation("0", "LOC_Z", "0"));
                 // Sub makes the whole base node a cut in the part.
-                pNcBase.BooleanOperation = eBooleanOperation.Sub;
+                pNcBase.BooleanOperation = eBooleanOperation.eDifference;
                 iNc = pNcNode.Clients.Add(pNcBase);
                 return pNcNode;
             }

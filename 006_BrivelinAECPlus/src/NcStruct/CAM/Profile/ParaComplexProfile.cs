@@ -80,7 +80,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Profile
                 int Id_Reflect = solid.Movements.Add(new NcMovementMirrow("Plan_XZ", "0.0", "0.0"));
 
                 // DEFAULT suboperation
-                solid.BooleanOperation = eBooleanOperation.Up;
+                solid.BooleanOperation = eBooleanOperation.eAddNode;
 
                 // The solid is added after its movements and its Up boolean operation are set.
                 int Id_Solid = node.Solids.Add(solid); 

@@ -46,7 +46,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Profile
                 SolidBrick gg2 = new SolidBrick(nd, SL.L("加工区域"), SL.L("0.015m;"), SL.L("0.015m;"), SL.L("0.015m;"));
                 gg2.Movements.Add(new NcMovementTranslation(SL.L("2刀具长度偏置"), SL.L("0.0m;"), SL.L("0.0255m;")));
                 gg2.Movements.Add(new NcMovementTranslation(SL.L("3刀具直径偏置"), SL.L("0.0m;"), SL.L("0.0m;")));
-                gg2.BooleanOperation = eBooleanOperation.eUNO;
+                gg2.BooleanOperation = eBooleanOperation.eUnion;
                 nd.Solids.Add(gg2);
                 SolidBrick gg3 = new SolidBrick(nd, SL.L("加工区域"), SL.L("0.015m;"), SL.L("0.015m;"), SL.L("0.015m;"));
                 gg3.Movements.Add(new NcMovementTranslation(SL.L("2刀具长度偏置"), SL.L("0.0m;"), SL.L("0.0m;")));
@@ -74,7 +74,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Profile
                 // Unlike the convex tool, this offset has a zero second component.
                 nd.Movements.Add(new NcMovementTranslation(SL.L("一个节点的实体偏移"), SL.L("0.0"), SL.L("0.0度")));
                 nd.Movements.Add(new NcMovementMirrow(SL.L("沿X轴方向的镜像"), SL.L("0.00度"), SL.L("0.0度")));
-                nd.BooleanOperation = eBooleanOperation.eUNO;
+                nd.BooleanOperation = eBooleanOperation.eUnion;
                 nc.Clients.Add(nd);
 
                 return nc;

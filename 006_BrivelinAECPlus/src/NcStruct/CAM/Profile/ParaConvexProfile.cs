@@ -43,7 +43,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Profile
                 //柱体2，刀杆。
                 SolidZylinder gg2 = new SolidZylinder(nd, SL.L("柱体1"), SL.L("0.015m;"), SL.L("0.5m;"), SL.L("0.015m;"));
                 gg2.Movements.Add(new NcMovementRotationGRAD(SL.L("绕Z坐标轴旋转（度）"), SL.L("0.0度"), SL.L("0.0度")));
-                gg2.BooleanOperation = eBooleanOperation.eUNO;
+                gg2.BooleanOperation = eBooleanOperation.eUnion;
                 nd.Solids.Add(gg2);
                 //end 刀具
 
@@ -61,7 +61,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Profile
                 // tool's node.
                 nd.Movements.Add(new NcMovementTranslation(SL.L("一个节点的实体偏移"), SL.L("0.0"), SL.L("0.005")));
                 nd.Movements.Add(new NcMovementMirrow(SL.L("沿X轴方向的镜像"), SL.L("0.00度"), SL.L("0.0度")));
-                nd.BooleanOperation = eBooleanOperation.eUNO;
+                nd.BooleanOperation = eBooleanOperation.eUnion;
                 nc.Clients.Add(nd);
 
                 return nc;

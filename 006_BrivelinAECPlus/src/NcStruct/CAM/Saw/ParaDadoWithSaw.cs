@@ -117,7 +117,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Saw
 
 
                 // Parent's Boolean Operation is that Child belongs to client!
-                nodeLocate.BooleanOperation = eBooleanOperation.Up;
+                nodeLocate.BooleanOperation = eBooleanOperation.eAddNode;
 
                 // Parent is attached last, after its tool solid and its CrossHeight shift are in
                 // place.

@@ -82,7 +82,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Shoulders
 					int iSZMove6 = iStartZapfen.Movements.Add( new Brivelin.CyNcStruct.NcMovementMirrow( A.SL.L(199770),
 						A.SL.L(199122),
 						A.SL.L(199122) ) );
-					iStartZapfen.BooleanOperation = Brivelin.CyNcStruct.eBooleanOperation.Union;
+					iStartZapfen.BooleanOperation = Brivelin.CyNcStruct.eBooleanOperation.eUnion;
 					startNode.Solids.Add( iStartZapfen);
 				}
 
@@ -134,7 +134,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Shoulders
 
 
 				// The start node is also set to union before it is attached to the cnc.
-				startNode.BooleanOperation = Brivelin.CyNcStruct.eBooleanOperation.Union;
+				startNode.BooleanOperation = Brivelin.CyNcStruct.eBooleanOperation.eUnion;
 
 				cnc.Clients.Add( startNode);
 

@@ -65,7 +65,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Shoulders
                 solidShoulder.Movements.Add(new NcMovementMirrow("Plan_XZ", "0.0", "0.0"));
 
                 // Set DEFAULT BooleanOperation define.
-                solidShoulder.BooleanOperation = eBooleanOperation.Up;
+                solidShoulder.BooleanOperation = eBooleanOperation.eAddNode;
 
                 // The shoulder is added after the centre brick, so its index in Solids is the next
                 // one.
@@ -96,7 +96,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Shoulders
                     int Id_solidTenonTranslation1 = solidTenon.Movements.Add(new NcMovementTranslation("AECTenonDistance", "0.0", "0.0"));
 
                     // Set DEFAULT BooleanOperation define.
-                    solidTenon.BooleanOperation = eBooleanOperation.Substraction;
+                    solidTenon.BooleanOperation = eBooleanOperation.eDifference;
 
                     int Id_solidTenon = nodeLocate.Solids.Add(solidTenon);
                 }
@@ -136,7 +136,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Shoulders
                 int Id_rotationZ = nodeLocate.Movements.Add(new NcMovementRotationGRAD("0.0", "0.0", "ZRotation"));
 
                 // Parent's Boolean Operation is that Child belongs to client!
-                nodeLocate.BooleanOperation = eBooleanOperation.Up;
+                nodeLocate.BooleanOperation = eBooleanOperation.eAddNode;
 
                 // Parent is attached as a client only after all its solids and movements are set.
                 node.Clients.Add(nodeLocate);

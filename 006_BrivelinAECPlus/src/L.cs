@@ -1,0 +1,14 @@
+// stand-in: the hidden-string table of the CNC machining sets (L.stL); decodes nothing.
+namespace Brivelin.AECPlus
+{
+    /// <summary>
+    /// stand-in: each lookup gives its id back as text ("#id").
+    /// </summary>
+    internal static class L
+    {
+        internal static string stL(int id)
+        {
+            return "#" + id;
+        }
+    }
+}
