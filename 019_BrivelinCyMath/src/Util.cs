@@ -65,7 +65,8 @@ namespace Brivelin.CyMath {
 			Clockwise = -1,
 			None = 0,
 			CounterClockwise = 1,
-			Positive = CounterClockwise
+			Positive = CounterClockwise,
+			WindingOdd = 2
 		}
 
 		/// <summary>

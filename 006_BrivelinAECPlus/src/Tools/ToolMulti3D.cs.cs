@@ -249,7 +249,7 @@ namespace Brivelin.AECPlus.Tools
 						{
 							// An edge that LineAboutLine matches to an edge already kept, within
 							// 0.0001, is skipped, so an edge shared by two faces is listed once.
-							if( RayXYZ.LineAboutLine( edgeRay, viewRay, 0.0001, out distance))
+							if( RayXYZ.LineAboutLine( edgeRay, viewRay, 0.0001, ref distance))
 							{
 								collinear = true;
 								break;
@@ -516,8 +516,8 @@ namespace Brivelin.AECPlus.Tools
 		public virtual void   ShowCursorInAllViews()
 		{
 			// Update all views
-			this.UpdateAllViews( ViewUpdateReason.ToolBeforeKeyInput);
-			this.UpdateAllViews( ViewUpdateReason.ToolAfterKeyInput);
+			this.UpdateAllViews( ViewUpdateReason.ClearCursor);
+			this.UpdateAllViews( ViewUpdateReason.DrawCursor);
 		}
 
 
@@ -888,9 +888,9 @@ namespace Brivelin.AECPlus.Tools
 					// Two view rays one snap radius apart on screen are compared at the depth of
 					// the current point. The distance between their plumb points is the world
 					// radius there.
-					Vector3 pPoint = Vector3.PlumbPoint( this.currentPoint, snapViewRay.origin, snapViewRay.origin + snapViewRay.direction, out lambda);
+					Vector3 pPoint = Vector3.PlumbPoint( this.currentPoint, snapViewRay.origin, snapViewRay.origin + snapViewRay.direction, ref lambda);
 
-					Vector3 pPoint1 = Vector3.PlumbPoint( pPoint, snapViewRay1.origin, snapViewRay1.origin + snapViewRay1.direction, out lambda);
+					Vector3 pPoint1 = Vector3.PlumbPoint( pPoint, snapViewRay1.origin, snapViewRay1.origin + snapViewRay1.direction, ref lambda);
 					if( pPoint1 != null)
 					{
 						// get the smallest distance
@@ -1138,7 +1138,8 @@ namespace Brivelin.AECPlus.Tools
 		/// </summary>
 		private GarmeZoSurface pickRoofSurface(Ray ray, out Vector3 interPoint)
 		{
-			AECRoofSurface aecRoofSurface = BaseRoofShape.PickRoofSurfaceGlobal( globalRoofSurfaces, ray, out interPoint);
+			interPoint = null;
+			AECRoofSurface aecRoofSurface = BaseRoofShape.PickRoofSurfaceGlobal( globalRoofSurfaces, ray, ref interPoint);
 			if( aecRoofSurface != null)
 			{
 				GarmeZoSurface surf = aecRoofSurface.RoofSurface;

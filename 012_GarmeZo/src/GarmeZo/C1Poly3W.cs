@@ -9,7 +9,7 @@ namespace GarmeZo
   /// 3D-Polygon der Dachberechnung; Basis der Dachflaechen (GarmeZoSurface).
   /// </summary>
   [DefaultMember("Item")]
-  public class C1Poly3W
+  public partial class C1Poly3W
     : Poly3
   {
     public C1Poly3W()

@@ -75,7 +75,12 @@ namespace Brivelin.PrilaZo.Attributes
     Value,
     Visible,
     WindowsIfSelectedType,
-    Write
+    Write,
+    AECObject,
+    Comment,
+    CyGUIDialogControlTag,
+    Embed,
+    selectable
   }
 
   #endregion
