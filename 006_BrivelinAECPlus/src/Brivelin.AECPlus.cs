@@ -20,7 +20,9 @@ public enum eAECEventArgsDescription
     eGetIgnoreWallClipping,
     eCheckObjectType,
     eCheckObjectForPosNumbers,
-    eCheckRoofeditorPlugInExist
+    eCheckRoofeditorPlugInExist,
+    DrawingClass,
+    LineProperties
 }
 
 /// <summary>

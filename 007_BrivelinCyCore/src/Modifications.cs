@@ -42,6 +42,7 @@ namespace Brivelin.CyCore
       /// </summary>
       MirrowX            = 16384,
       MirrowY            = 32768,
+      CHOOSING           = 65536,
 
    }
  

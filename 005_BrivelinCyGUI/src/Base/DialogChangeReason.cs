@@ -40,7 +40,8 @@ namespace Brivelin.CyGUI.Base
         /// <summary>
         /// Page reset to its data
         /// </summary>
-        PageReset
+        PageReset,
+        Selection
     };
 
 }

@@ -71,7 +71,10 @@ namespace Brivelin.CyCore.Tools
          DoneByEnter = 1,
          NoPointConstruction = 2,
          ProcessingMouseWheel = 4,
-         PermanentOptionsControl = 8
+         PermanentOptionsControl = 8,
+         NoCursor = 16,
+         RetainTransformationCS = 32,
+         Universal2D = 64
       }
 
       public Tool(Document doc, BFoil foil, string undoText, Cursor cursor, ExclusiveMode exclusiveMode)

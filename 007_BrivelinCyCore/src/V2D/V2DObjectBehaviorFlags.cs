@@ -24,7 +24,9 @@ namespace Brivelin.CyCore.V2D
 		DrawHighlightedOnly		= 0x0040,
 		DrawAlwaysNormal		= 0x0080,
 		DontSaveToSymbol		= 0x0100,
-		DontCursorLines			= 0x0200
+		DontCursorLines			= 0x0200,
+		OnPlane					= 0x0400,
+		UseFill					= 0x0800
 	}
 
 }

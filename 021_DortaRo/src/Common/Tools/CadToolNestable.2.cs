@@ -614,7 +614,7 @@ namespace DortaRo.Common.Tools
     public class CadToolRectOnPlane : global::DortaRo.Common.Tools.CadTool3dUniversal
     {
         public CadToolRectOnPlane(Document doc, Brivelin.CyCore.BFoil foil, string undoText, Brivelin.CyCore.Cursors.Cursor cursor):
-            base(doc, foil, undoText, cursor, Tool.ExclusiveMode.NonExclusive, ToolPolygon.PolyType.Polyline)
+            base(doc, foil, undoText, cursor, Tool.ExclusiveMode.Nestable, ToolPolygon.PolyType.Open)
         {
             this.restrictToWorkingPlane = false;
             this.referencePlane = null;

@@ -180,16 +180,16 @@ namespace DortaRo.Elements.BarElements
     {
       switch (nameCase)
       {
-        case TypeNameCase.LOWERCASE:
+        case TypeNameCase.LowerCase:
           {
             return ResourceHelper.GetString("Barelement");
           }
 
-        case TypeNameCase.CAPITALIZED:
+        case TypeNameCase.UpperFirstCase:
           {
             return ResourceHelper.GetString("Barelement");
           }
-        case TypeNameCase.UPPERCASE:
+        case TypeNameCase.UpperCase:
           {
             return ResourceHelper.GetString("Barelement");
           }
@@ -199,17 +199,17 @@ namespace DortaRo.Elements.BarElements
 
     public override bool IsMutableBy(Modifications modification)
     {
-      if (FlagSet.AnyFlagsSet(modification, Modifications.CHANGED_GEOMETRY))
+      if (FlagSet.AnyFlagsSet(modification, Modifications.Transform))
       {
         return true;
       }
 
-      if (FlagSet.AnyFlagsSet(modification, Modifications.MOVABLE | Modifications.TURNABLE | Modifications.STRETCHABLE | Modifications.SCALABLE))
+      if (FlagSet.AnyFlagsSet(modification, (Modifications.MoveX | Modifications.MoveY | Modifications.MoveZ) | (Modifications.RotateX | Modifications.RotateY | Modifications.RotateZ) | Modifications.Transform | Modifications.Transform))
       {
         return true;
       }
 
-      if (FlagSet.AnyFlagsSet(modification, Modifications.RENAMABLE | Modifications.COMMENTABLE | Modifications.COPYABLE | Modifications.CUTABLE))
+      if (FlagSet.AnyFlagsSet(modification, Modifications.AssignProperties | Modifications.AssignProperties | Modifications.Copy | Modifications.Delete))
       {
         return true;
       }

@@ -107,7 +107,7 @@ namespace DortaRo.Elements.BarElements
 		{
 			// Sub-element changes return null, presumably so that no rebuild data is produced for
 			// this element in that case.
-			if (reason == TreeMutationReason.SubElementsChange)
+			if (reason == TreeMutationReason.Changed)
 			{
 				return null;
 			}
@@ -200,10 +200,10 @@ namespace DortaRo.Elements.BarElements
             {
                 switch (eventArgs.EventArgs.Reason)
                 {
-                    case Brivelin.CyGUI.Base.DialogChangeReason.FormCancel:
+                    case Brivelin.CyGUI.Base.DialogChangeReason.PageReset:
                         updateVisuMaterial();
                         break;
-                    case Brivelin.CyGUI.Base.DialogChangeReason.FormOk:
+                    case Brivelin.CyGUI.Base.DialogChangeReason.ApplyData:
                         ConstructSolidGeometry();
                         visualizationObject = CreateVisualizationObject();
                         break;
@@ -249,16 +249,16 @@ namespace DortaRo.Elements.BarElements
 
         public override bool IsMutableBy(Modifications modification)
         {
-            if (modification.AnyFlagsSet(Modifications.Elevate))
+            if (modification.AnyFlagsSet(Modifications.MoveZ))
                 return true;
 
-            if (modification.AnyFlagsSet(Modifications.FreeMove))
+            if (modification.AnyFlagsSet((Modifications.MoveX | Modifications.MoveY | Modifications.MoveZ)))
                 return true;
             
-            if (modification.AnyFlagsSet(Modifications.DoRotate | Modifications.DoScale | Modifications.Move3DManipulator))
+            if (modification.AnyFlagsSet((Modifications.RotateX | Modifications.RotateY | Modifications.RotateZ) | Modifications.Transform | Modifications.Transform))
                 return true;
             
-            if (modification.AnyFlagsSet(Modifications.DoMoveV2D | Modifications.MoveOriginTo))
+            if (modification.AnyFlagsSet((Modifications.MoveX | Modifications.MoveY) | (Modifications.MoveX | Modifications.MoveY | Modifications.MoveZ)))
                 return true;
 
             return false;
@@ -337,7 +337,7 @@ namespace DortaRo.Elements.BarElements
 						{
 							if (poly3ex.Contours.Count < 1) continue;
 							viewMan.InsertPoly3Ex(this, poly3ex, pens, new FillProperties(), V2DObjectBehaviorFlags.OnPlane |
-								V2DObjectBehaviorFlags.OnView | V2DObjectBehaviorFlags.Editable);
+								V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable);
 						}
 					}
 				}

@@ -56,7 +56,7 @@ namespace DortaRo.Elements.BarTools
         /// but mProperties still keeps the object that was passed in.
         /// </summary>
         public BarToolBase(Document doc, BFoil foil, string undoText, Cursor cursor, ExclusiveMode exclusiveMode, BarBaseProperties barProps)   // Toolbase
-             : base(doc, foil, undoText, cursor, exclusiveMode, ToolPolygon.PolyType.NotClosed)
+             : base(doc, foil, undoText, cursor, exclusiveMode, ToolPolygon.PolyType.Open)
         {
             mProperties = barProps;
             mBarProps = mProperties as BarBaseProperties;
@@ -526,14 +526,14 @@ namespace DortaRo.Elements.BarTools
         public override void Menu_CancelClick(object sender, EventArgs e)
         {
             UpdateAllViews(ViewUpdateReason.ClearCursor); // loescht Cursor im CurrentViewMap
-            document.ToolStack.Pop(Tool.Result.Ended);
+            document.ToolStack.Pop(Tool.Result.Done);
         }
 
         public override Tool.Result OnKeyDown(object sender, KeyEventArgs e, IViewMapGeo viewMap)
         {
             Tool.Result sdResult = base.OnKeyDown(sender, e, viewMap);
             if (e.KeyCode == Keys.Escape)
-                return Result.Cancel;
+                return Result.Abort;
 
             // Keys change the placement only after the first point is stored.
             if (Count > 0)

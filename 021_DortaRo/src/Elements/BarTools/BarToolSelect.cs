@@ -82,7 +82,7 @@ namespace DortaRo.Elements.BarTools
         public override void Menu_ExitClick(object sender, EventArgs e)
         {
             base.Menu_ExitClick(sender, e);
-            Tool pop = document.ToolStack.Pop(Result.Finished);
+            Tool pop = document.ToolStack.Pop(Result.Done);
 
         }
 

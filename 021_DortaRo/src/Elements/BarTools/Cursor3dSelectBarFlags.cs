@@ -25,6 +25,7 @@ namespace DortaRo.Elements.BarTools
 		cross = 0x0020,
 		systemAxis = 0x0040,
 		systemNodes = 0x0080,
-		surfaceUnderCursor = 0x0100
+		surfaceUnderCursor = 0x0100,
+		none = 0
 	}
 }

@@ -76,11 +76,11 @@ namespace DortaRo.Elements.Edit
 		{
 			switch (nameCase)
 			{
-				case TypeNameCase.normal:
+				case TypeNameCase.Singular:
 					return ResourceHelper.GetString(Constants._Trimcut_Name_Normal);
-				case TypeNameCase.upper:
+				case TypeNameCase.UpperCase:
 					return ResourceHelper.GetString(Constants._Trimcut_Name_Normal);
-				case TypeNameCase.lower:
+				case TypeNameCase.LowerCase:
 					return ResourceHelper.GetString(Constants._Trimcut_Name_Normal);
 			}
 			return ResourceHelper.GetString(Constants._Trimcut_Name_Normal);

@@ -45,7 +45,7 @@ namespace DortaRo.Elements.MoveAndCopy
 		protected Matrix34 destinationMatrix = new Matrix34();
 
         public Tool3DMoveCopyBase(Brivelin.CyCore.Document doc, BFoil foil, string undoText, global::Brivelin.CyCore.Cursors.Cursor cursor, ExclusiveMode exclusiveMode)
-            : base(doc, foil, undoText, cursor, exclusiveMode, global::Brivelin.CyCore.Tools.ToolPolygon.PolyType.simple)
+            : base(doc, foil, undoText, cursor, exclusiveMode, global::Brivelin.CyCore.Tools.ToolPolygon.PolyType.Open)
 		{
             this.stepCount = 0;
 			CreateCursor();

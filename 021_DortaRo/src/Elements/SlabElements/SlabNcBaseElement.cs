@@ -116,7 +116,7 @@ namespace DortaRo.Elements.SlabElements
         {
             // Closing the alternatives page supplies no update data. Every other reason hands back
             // the element itself.
-            if (reason == Brivelin.CyAEC.Elements.TreeMutationReason.CloseModifyingAlternativesPage)
+            if (reason == Brivelin.CyAEC.Elements.TreeMutationReason.ExChanged)
                 return null;
             return this;
         }
@@ -157,7 +157,7 @@ namespace DortaRo.Elements.SlabElements
                     case DialogChangeReason.Selection: 
                         UpdateVisualizationMaterials();
                         break;
-                    case DialogChangeReason.Ok:
+                    case DialogChangeReason.ApplyData:
                         this.ConstructSolidGeometry();
                         this.visualizationObject = this.CreateVisualizationObject();
                         break;
@@ -274,7 +274,7 @@ namespace DortaRo.Elements.SlabElements
                         foreach (Poly3Ex polyEx in solid.FacesPolys())
                             if (polyEx.Contours.Count >= 1)
                                 viewMan.InsertPoly3Ex(this, polyEx, lp, new FillProperties(),
-                                    V2DObjectBehaviorFlags.VisibleInViewManr | V2DObjectBehaviorFlags.SelectableInViewManr |
+                                    V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable |
                                                     V2DObjectBehaviorFlags.UseFill);
                 }
                 else

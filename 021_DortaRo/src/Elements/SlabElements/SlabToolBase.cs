@@ -38,7 +38,7 @@ namespace DortaRo.Elements.SlabElements
         BasePropertiesCollList defaultProps = new BasePropertiesCollList();
      
         public SlabToolBase(Document doc, BFoil foil, String undoText)
-            : base(doc, foil, undoText, null, Tool.ExclusiveMode.ExclusiveBoth, ToolPolygon.PolyType.Polygon)
+            : base(doc, foil, undoText, null, Tool.ExclusiveMode.Exclusive, ToolPolygon.PolyType.Closed)
         {
             this.restrictToWorkingPlane = false;
             this.referencePlane = null;
