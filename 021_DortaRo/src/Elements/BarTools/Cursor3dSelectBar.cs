@@ -423,7 +423,7 @@ namespace DortaRo.Elements.BarTools
 
 		/// <summary>
 		/// 2D pass over bars, targets and corner targets. Targets and corner targets are drawn
-		/// through their L bar; true is passed only for A_TargetNc.
+		/// through their L bar; true is passed only for BarElementHolder.
 		/// </summary>
 		private void Draw_TargetBox()
 		{
@@ -434,21 +434,21 @@ namespace DortaRo.Elements.BarTools
             foreach (object x in this.theObjects) {
 
 				BarNcBaseElement barEl = null;
-				A_TargetNc tgNc = null;
-				CornerTargetNc cnrTgNc = null;
+				BarElementHolder tgNc = null;
+				BarElementReference cnrTgNc = null;
 				if (x is BarNcBaseElement) {
 					barEl = x as BarNcBaseElement;
 				}
-				else if (x is A_TargetNc) {
-					tgNc = x as A_TargetNc;
+				else if (x is BarElementHolder) {
+					tgNc = x as BarElementHolder;
 					if (tgNc != null) {
-	                    barEl = tgNc.L;
+	                    barEl = tgNc.Element;
                     }
 				}
-				else if (x is CornerTargetNc) {
-					cnrTgNc = x as CornerTargetNc;
+				else if (x is BarElementReference) {
+					cnrTgNc = x as BarElementReference;
 					if (cnrTgNc != null) {
-                        barEl = cnrTgNc.L;
+                        barEl = cnrTgNc.Element;
                     }
 				}
                 else {
@@ -734,22 +734,22 @@ namespace DortaRo.Elements.BarTools
                 foreach (object x in this.theObjects) {
 
 				    BarNcBaseElement barEl = null;
-				    A_TargetNc tgNc = null;
-				    CornerTargetNc cnrTgNc = null;
+				    BarElementHolder tgNc = null;
+				    BarElementReference cnrTgNc = null;
 
 				    if (x is BarNcBaseElement) {
 					    barEl = x as BarNcBaseElement;
 				    }
-				    else if (x is A_TargetNc) {
-					    tgNc = x as A_TargetNc;
+				    else if (x is BarElementHolder) {
+					    tgNc = x as BarElementHolder;
 					    if (tgNc != null) {
-	                        barEl = tgNc.L;
+	                        barEl = tgNc.Element;
                         }
 				    }
-				    else if (x is CornerTargetNc) {
-					    cnrTgNc = x as CornerTargetNc;
+				    else if (x is BarElementReference) {
+					    cnrTgNc = x as BarElementReference;
 					    if (cnrTgNc != null) {
-                            barEl = cnrTgNc.L;
+                            barEl = cnrTgNc.Element;
                             margin = 0;
                         }
 				    }
@@ -1068,11 +1068,11 @@ namespace DortaRo.Elements.BarTools
 
 
 		/// <summary>
-		/// Corner targets are removed only if CornerTargetNc derives from A_TargetNc.
+		/// Corner targets are removed only if BarElementReference derives from BarElementHolder.
 		/// </summary>
 		public void ClearTargetBars()
 		{
-			this.ClearTypedObjects(typeof(A_TargetNc));
+			this.ClearTypedObjects(typeof(BarElementHolder));
 		}
 
 		public void ClearBars()
@@ -1113,7 +1113,7 @@ namespace DortaRo.Elements.BarTools
 			int i = this.theObjects.Add(Bar);
 		}
 
-		internal void AddTarget(A_TargetNc target)
+		internal void AddTarget(BarElementHolder target)
 		{
 			int i = this.theObjects.Add(target);
 		}

@@ -226,7 +226,7 @@ namespace DortaRo.Elements.MoveAndCopy
 
 		public override void CreateCursor()
 		{
-			cursor = new MoveAndCopyCursor3D_InPlane(this);
+			cursor = new Cursor3dMoveCopy(this);
 		}
 
 		public void InitToolStack(string mainStatusText)

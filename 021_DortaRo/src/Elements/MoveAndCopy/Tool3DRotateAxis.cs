@@ -135,7 +135,7 @@ namespace DortaRo.Elements.MoveAndCopy
         /// </summary>
         public override void CreateCursor()
         {
-            this.cursor = new Common.Tools.Cursor3dUniversalRotationAlongAxisHandle(this);
+            this.cursor = new Cursor3dRotateAxis(this);
         }
 
         /// <summary>

@@ -124,7 +124,7 @@ namespace DortaRo.Elements.MoveAndCopy
         /// </summary>
         public override void CreateCursor()
         {
-            this.cursor = new Common.Tools.Cursor3dUniversalRotationInPlaneHandle(this);
+            this.cursor = new Cursor3dRotatePlane(this);
         }
 
         /// <summary>
