@@ -43,6 +43,7 @@ namespace Brivelin.CyCore
       MirrowX            = 16384,
       MirrowY            = 32768,
       CHOOSING           = 65536,
+      Snapping           = 131072,
 
    }
  

@@ -99,6 +99,14 @@ namespace Brivelin.CyMath
             return new Matrix34(this);
         }
 
+        /// <summary>
+        /// Resets the transform to the identity.
+        /// </summary>
+        public void InitIdentity()
+        {
+            CopyValuesFrom(identityMatrix);
+        }
+
         public void CopyValuesFrom(Matrix34 source)
         {
             Array.Copy(source.m, m, 12);

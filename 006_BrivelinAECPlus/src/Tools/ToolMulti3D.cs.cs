@@ -709,7 +709,7 @@ namespace Brivelin.AECPlus.Tools
 		/// <summary>
 		/// Set the Target WC point corresponding to actual screen DC point ( dependent on current view)
 		/// </summary>
-		protected virtual void SetTargetPoint( IViewMapGeo viewMap)
+		public virtual void SetTargetPoint( IViewMapGeo viewMap)
 		{
 			// Snapping to a guide or edge crossing runs first and may move currentPoint, so the
 			// target is derived from the snapped point.

@@ -11,6 +11,7 @@ namespace DortaRo.Common.Tools
   using Brivelin.CyMath.Geo3D;
   using Brivelin.PrilaZo;
   using Brivelin.AECPlus.Tools;
+  using Brivelin.CyAEC.Elements;
 
   /// <summary>
   /// The 3D input tool of the bar, slab and edit tools: AECPlus' ToolMulti3D under the names this
@@ -76,11 +77,39 @@ namespace DortaRo.Common.Tools
     }
 
     /// <summary>
-    /// Local matrix of a bar on the given axis.
+    /// Local matrix of a bar on the given axis (the bar tools override it; ToolMulti3D asks for
+    /// it as its beam matrix).
     /// </summary>
-    public Matrix34 GetBarMatrix(Line3 axis)
+    public virtual Matrix34 GetBarMatrix(Line3 axis)
     {
-      return this.GetBeamMatrix(axis);
+      return base.GetBeamMatrix(axis);
+    }
+
+    public override Matrix34 GetBeamMatrix(Line3 axis)
+    {
+      return this.GetBarMatrix(axis);
+    }
+
+    /// <summary>
+    /// Called before and after a new element goes into the document; the plug-in tools add their
+    /// properties there.
+    /// </summary>
+    protected virtual void OnBeforeInsertToDocument(AECElement aec)
+    {
+    }
+
+    protected virtual void OnAfterInsertToDocument(AECElement aec)
+    {
+    }
+
+    /// <summary>
+    /// Rebuilds the snap buffers of element edges and guide rays, so a newly inserted element
+    /// snaps too.
+    /// </summary>
+    protected void ResetElementEdgeBuffer()
+    {
+      this.tempGuideList.Clear();
+      this.CreateElementEdgeBuffer();
     }
 
     public double GetWorldSnapRadius()

@@ -861,7 +861,7 @@ namespace DortaRo.Common.Tools
 
                 if (FlagSet.AnyFlagsSet(theCursorFlags, Cursor3dUniversalFlags.barEle))
                 {
-                    foreach (Brivelin.CyMath.Collections.Poly3Ex polys in facePolys)
+                    foreach (Brivelin.CyMath.Geo3D.Poly3Ex polys in facePolys)
                     {
                         var trianglesR = Tesselator.Tesselate(polys);
                         if (trianglesR != null)
@@ -918,7 +918,7 @@ namespace DortaRo.Common.Tools
                     sSize.Transform(new Matrix4(me));
                     facePolys = sSize.FacesPolys();
 
-                    foreach (Brivelin.CyMath.Collections.Poly3Ex polys in facePolys)
+                    foreach (Brivelin.CyMath.Geo3D.Poly3Ex polys in facePolys)
                     {
                         var trianglesY = Tesselator.Tesselate(polys);
                         if (trianglesY != null)
@@ -961,7 +961,7 @@ namespace DortaRo.Common.Tools
                     // The unit box is tessellated once, and every axis only transforms those
                     // triangles. This avoids tessellating again per axis.
                     triangles = new Triangle3List();
-                    foreach (Brivelin.CyMath.Collections.Poly3Ex polys in facePolys)
+                    foreach (Brivelin.CyMath.Geo3D.Poly3Ex polys in facePolys)
                     {
                         var trianglesR = Tesselator.Tesselate(polys);
                         if (trianglesR != null)
@@ -1105,7 +1105,7 @@ namespace DortaRo.Common.Tools
 
                 // Each face contour becomes a closed polyline on the line list instead of filled
                 // triangles. This is the wireframe form used by the 2D path.
-                foreach (Brivelin.CyMath.Collections.Poly3Ex polys in facePolys)
+                foreach (Brivelin.CyMath.Geo3D.Poly3Ex polys in facePolys)
                 {
                     foreach (var ct1 in polys.Contours)
                     {
@@ -1127,7 +1127,7 @@ namespace DortaRo.Common.Tools
                     me1 = Matrix34.Scaling(tArrow, t1 + t3, t2 + t3) * Matrix34.Translation(0, -0.5 * t1, -1 * t2) *
                         Matrix34.Translation(tt - tArrow, -0.5 * t3, -0.5 * t3) * axisModelMatrix;
 
-                    foreach (Brivelin.CyMath.Collections.Poly3Ex polys in facePolys)
+                    foreach (Brivelin.CyMath.Geo3D.Poly3Ex polys in facePolys)
                     {
                         foreach (var ct1 in polys.Contours)
                         {
@@ -1371,7 +1371,7 @@ namespace DortaRo.Common.Tools
         {
             try
             {
-                Line3 edge = theTool.GetSnapEdge(theTool.SnapInfo as SnapInfo);
+                Line3 edge = theTool.GetSnapEdge();
                 if (edge != null)
                 {
                     ColoredLine3 coloredLine;

@@ -323,7 +323,7 @@ namespace DortaRo.Elements.BarTools
                         // oriented to rise, is turned 90° in the crease's local XY, giving a
                         // horizontal line at right angles to the edge.
                         double zDormer = (rr.FindParent(typeof(BaseRoofShape)) as BaseRoofShape).GetLevelZ();
-                        GarmeZoEdge r = (rSurface as AECRoofSurface).RoofSurface.FindEdge(OrientationType.bottom);
+                        GarmeZoEdge r = (rSurface as AECRoofSurface).RoofSurface.FindEdge(GarmeZoEdgeInfo.S1S1);
 
                         Matrix34 mat = rr.GetGlobalMatrix();
                         Matrix34 inv = Matrix34.Invert(mat);

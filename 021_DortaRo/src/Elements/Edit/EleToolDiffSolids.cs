@@ -12,7 +12,6 @@ using Brivelin.CyNcStruct.CAM;
 using DortaRo.Common.Tools;
 using DortaRo.Elements.BarElements;
 using DortaRo.Elements.BarTools;
-using CyDebug = Brivelin.PrilaZo.Debug;
 using Cursor = Brivelin.CyCore.Cursors.Cursor;
 
 namespace DortaRo.Elements.Edit

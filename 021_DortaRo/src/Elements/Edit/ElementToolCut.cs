@@ -12,7 +12,6 @@ using Brivelin.PrilaZo;
 using DortaRo.Common.Tools;
 using DortaRo.Elements.BarElements;
 using DortaRo.Elements.BarTools;
-using CyDebug=Brivelin.PrilaZo.Debug;
 using Brivelin.CyCore.Collections;
 
 namespace DortaRo.Elements.Edit
@@ -151,7 +150,7 @@ namespace DortaRo.Elements.Edit
 							CadTool3dUniversal.DeSelectObjects(true,document,selectedBars);
 							TrimCutElement.CutObjectsFree(this, trimProps);
 
-							CadToolSelectElements cadToolSelectElements = new CadToolSelectElements(Document, Foil, this, undoText, null, null);
+							cadToolSelectElements = new CadToolSelectElements(Document, Foil, this, undoText, null, null);
 							cadToolSelectElements.statusText = statusText;
 							// A new element selection is pushed so the user can cut again without
 							// restarting the tool.

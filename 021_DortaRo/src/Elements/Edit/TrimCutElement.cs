@@ -13,7 +13,6 @@ using Brivelin.CyMath.Collections;
 using Brivelin.PrilaZo;
 using DortaRo.Common.Tools;
 using DortaRo.Elements.BarElements;
-using CyDebug=Brivelin.PrilaZo.Debug;
 
 namespace DortaRo.Elements.Edit
 {

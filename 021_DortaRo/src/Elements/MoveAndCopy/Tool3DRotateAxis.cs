@@ -87,7 +87,7 @@ namespace DortaRo.Elements.MoveAndCopy
             if (4 == stepCount || 5 == stepCount)
             {
                 this.AxisList.Clear();
-                int index1 = this.AxisList.Add(AxisStart);
+                int index1 = this.AxisList.Add(RotationAxis);
             }
             if (5 == this.stepCount)
             {

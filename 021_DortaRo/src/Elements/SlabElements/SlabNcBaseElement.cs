@@ -207,13 +207,13 @@ namespace DortaRo.Elements.SlabElements
 
         public override bool IsMutableBy(Modifications modification)
         {
-            if (FlagSet.AnyFlagsSet(modification, Modifications.Position))
+            if (FlagSet.AnyFlagsSet(modification, (Modifications.MoveX | Modifications.MoveY | Modifications.MoveZ)))
                 return true;
-            if (FlagSet.AnyFlagsSet(modification, Modifications.Orientation))
+            if (FlagSet.AnyFlagsSet(modification, (Modifications.RotateX | Modifications.RotateY | Modifications.RotateZ)))
                 return true;
-            if (FlagSet.AnyFlagsSet(modification, Modifications.Size | Modifications.Material | Modifications.Profile))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.Transform | Modifications.AssignProperties | Modifications.Transform))
                 return true;
-            if (FlagSet.AnyFlagsSet(modification, Modifications.MinSize | Modifications.MaxSize | Modifications.Snapping))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.Transform | Modifications.Transform | Modifications.Snapping))
                 return true;
             return false;
         }
