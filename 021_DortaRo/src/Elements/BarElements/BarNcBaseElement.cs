@@ -524,6 +524,8 @@ namespace DortaRo.Elements.BarElements
                 }
 
                 // For Opening creation
+                // The listed cut elements are subtracted from the new solids.
+                NcElementUtils.DifferenceSolids(this);
                 NcElementUtils.CreateOpeningArea(this);
             }
             catch (Exception ex)

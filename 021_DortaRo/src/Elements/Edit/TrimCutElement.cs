@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using Brivelin.CyCore;
+using Brivelin.CyCore.Tools;
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyGUI;
@@ -102,6 +103,38 @@ namespace DortaRo.Elements.Edit
 
 				
 			}
+		}
+
+		/// <summary>
+		/// Trims the bars of the properties at their planes: the cut dialog previews the cut copies;
+		/// on OK the bars are replaced in the document by their copies.
+		/// </summary>
+		internal static void CutObjects(Tool tool, TrimCutProperties props)
+		{
+			Cut(tool, props);
+		}
+
+		/// <summary>
+		/// As CutObjects, for any elements cut freely with the planes.
+		/// </summary>
+		internal static void CutObjectsFree(Tool tool, TrimCutProperties props)
+		{
+			Cut(tool, props);
+		}
+
+		private static void Cut(Tool tool, TrimCutProperties props)
+		{
+			Document doc = tool.Document;
+			TrimCutElement element = new TrimCutElement(doc, props);
+			// The dialog page cuts into ObjectsBuffer and shows the copies instead of the originals;
+			// on cancel it puts the originals back itself.
+			if (element.ShowDialog() != System.Windows.Forms.DialogResult.OK || props.ObjectsBuffer == null)
+				return;
+			foreach (BaseObject original in props.Objects)
+				doc.Remove(original, Document.UndoMode.CreateItem);
+			foreach (BaseObject copy in props.ObjectsBuffer)
+				doc.ViewManRemove(copy, true);
+			doc.Insert(props.ObjectsBuffer, tool.Foil, Document.UndoMode.CreateItem);
 		}
 
 		#endregion

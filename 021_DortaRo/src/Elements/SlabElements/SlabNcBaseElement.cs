@@ -412,6 +412,8 @@ namespace DortaRo.Elements.SlabElements
 
                     // Calculation polygons and the create-box event happen only when the tree
                     // produced solids.
+                    // The listed cut elements are subtracted from the new solids.
+                    NcElementUtils.DifferenceSolids(this);
                     NcElementUtils.CreateCalculationPolys2(this);
                     AECEvents.FireOnCreateBoxElement(this, new AECEventArgs(nodeSolids));
                 }
