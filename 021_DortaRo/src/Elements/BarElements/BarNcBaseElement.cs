@@ -523,9 +523,9 @@ namespace DortaRo.Elements.BarElements
                     int index = solids.Add(Cylinder);
                 }
 
-                // For Opening creation
                 // The listed cut elements are subtracted from the new solids.
                 NcElementUtils.DifferenceSolids(this);
+                // For Opening creation
                 NcElementUtils.CreateOpeningArea(this);
             }
             catch (Exception ex)
