@@ -125,6 +125,15 @@ namespace DortaRo.Resources {
         }
         
         /// <summary>
+        ///   Message of a copy between properties of the wrong type.
+        /// </summary>
+        public static string badTypeExceptionString {
+            get {
+                return ResourceManager.GetString("badTypeExceptionString", resourceCulture);
+            }
+        }
+        
+        /// <summary>
         ///   Sucht eine lokalisierte Zeichenfolge, die Dummy String for Multi-Const ähnelt.
         /// </summary>
         public static string strDummy {

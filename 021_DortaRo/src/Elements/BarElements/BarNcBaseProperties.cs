@@ -111,7 +111,7 @@ namespace DortaRo.Elements.BarElements
       BarNcBaseProperties dest = (BarNcBaseProperties)destination;
       if (dest == null)
       {
-        throw new BaseArgumentException(Resources.badTypeExceptionString, "destination");
+        throw new BaseArgumentException(Resources.Strings.badTypeExceptionString, "destination");
       }
 
       // Call CopyValuesTo in base class
@@ -135,7 +135,7 @@ namespace DortaRo.Elements.BarElements
       BarNcBaseProperties src = source as BarNcBaseProperties;
       if (src == null)
       {
-        throw new BaseArgumentException(Resources.badTypeExceptionString, "source");
+        throw new BaseArgumentException(Resources.Strings.badTypeExceptionString, "source");
       }
 
       //  Call CopyValuesFrom in base class

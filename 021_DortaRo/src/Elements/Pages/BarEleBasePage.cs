@@ -50,7 +50,7 @@ namespace DortaRo.Elements.Pages
         public override void PostInitialize()
         {
             base.PostInitialize();
-            this.Init_UI();
+            this.InitializeComponent();
         }
 
         private BarToolBase BarTool
@@ -88,7 +88,7 @@ namespace DortaRo.Elements.Pages
                         Brivelin.CySolid.Solid solid = geos[0].mCySolid.Clone() as Brivelin.CySolid.Solid;
                         Matrix34 m1 = Matrix34.Translation(0.0, 0.5 * data.Width, 1.0 * data.Height) * Matrix34.Scaling(1.0, 1.0 / data.Width, 1.0 / data.Height);
                         solid.Transform(new Matrix4(m1));
-                        barTool.T(solid);
+                        barTool.UniversalCursor3D.TheUnitBox = solid;
                     }
                     if (type == Keys.F5)
                     {

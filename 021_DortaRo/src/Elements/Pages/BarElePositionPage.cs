@@ -143,7 +143,7 @@ namespace DortaRo.Elements.Pages
                 preInitText = resources.GetString("$this.Text");
                 return;
             }
-            InitializePage();
+            InitializeComponent();
         }
 
         // Overrides

@@ -83,7 +83,7 @@ namespace DortaRo.Elements.Pages
             }
             else
             {
-                DataBindGraphicalUserInterface();
+                InitializeComponents();
             }
         }
         #endregion Constructors
