@@ -27,6 +27,13 @@ using Brivelin.CyNcStruct.Solids;
 			mVal = new NcParaValue();
 		}
 		
+		/// <summary>
+		/// A parameter holding a plain number.
+		/// </summary>
+		public NcPara (string name,double doubleVal) : this(name,doubleVal,"")
+		{
+		}
+
 		public NcPara (string name,double doubleVal,string stringVal)
 		{
 			mVal = new NcParaValue(doubleVal,stringVal);

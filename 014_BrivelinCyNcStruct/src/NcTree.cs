@@ -398,6 +398,14 @@ namespace Brivelin.CyNcStruct
 			int i = mPlacingFilter.Add(pFilter);
 		}
 		
+		/// <summary>
+		/// The solids of the whole tree (from its root).
+		/// </summary>
+		public SolidObjCollection CreateSolids()
+		{
+			return CreateSolids(null);
+		}
+
 		// null if failed
 		// returns SolidObjCollection containing all SolidObjs from root
 		public SolidObjCollection CreateSolids(NcNode root)

@@ -20,7 +20,7 @@ namespace Brivelin.CyNcStruct.Solids
     /// <summary>
     /// Globalmatrix, mit der der Solid aus seinem lokalen System transformiert wurde.
     /// </summary>
-    internal Matrix34 mMatrix;
+    public Matrix34 mMatrix;
     /// <summary>
     /// Erzeugendes NC-Objekt; kann null sein.
     /// </summary>

@@ -865,7 +865,7 @@ namespace DortaRo.Elements.BarElements
 				{
 					if (node.SolidMaterialIndex < visualizationMaterials.Count)
 					{
-						node.Material.CopyFrom(visualizationMaterials[node.SolidMaterialIndex]);
+						node.Material.CopyFrom(visualizationMaterials[node.SolidMaterialIndex], false);
 						node.TextureTransform.CopyValuesFrom(NcBaseProperties.TextureTransform);
 					}
 

@@ -10,6 +10,7 @@ using Brivelin.PrilaZo;
 using Brivelin.CyGUI;
 using DortaRo.Common.Tools;
 using DortaRo.Elements.BarElements;
+using Brivelin.CyAEC.Elements;
 using Application = Brivelin.CyCore.Application;
 using Cursor = Brivelin.CyCore.Cursors.Cursor;
 
