@@ -114,7 +114,7 @@ namespace Brivelin.CyNcStruct
         /// Hängt eine Kopie von bough (mit allen Kindern) als Kind an diesen Knoten.
         /// </summary>
         /// <returns>Die eingefügte Kopie, oder null.</returns>
-        internal NcNode InsertBough(NcNode bough)
+        public NcNode InsertBough(NcNode bough)
         {
             try
             {
@@ -128,6 +128,17 @@ namespace Brivelin.CyNcStruct
                 Logging.Log(this, LogE.StackTrace);
             }
             return null;
+        }
+
+        /// <summary>
+        /// Hängt den Knoten selbst (ohne Kopie) als Kind an diesen Knoten.
+        /// </summary>
+        /// <returns>Der eingehängte Knoten.</returns>
+        public NcNode AddClient(NcNode client)
+        {
+            client.mParentObj = this;
+            int k = this.mClients.Add(client);
+            return client;
         }
 
         #endregion Clone
@@ -151,7 +162,7 @@ namespace Brivelin.CyNcStruct
         /// Matrizen.
         /// </summary>
         /// <returns>false, wenn eine Berechnung fehlschlug.</returns>
-        internal bool ComputeMovementsAndParameter()
+        public bool ComputeMovementsAndParameter()
         {
             bool ok = this.ComputeParameterAndMovements();
             this.mMatrix = null;
