@@ -23,7 +23,7 @@ using Brivelin.CyAEC.Elements;
 using System.Windows.Forms;
 
 
-namespace AECPlus.BatiRoof
+namespace A
 {
     internal class TL
     {
