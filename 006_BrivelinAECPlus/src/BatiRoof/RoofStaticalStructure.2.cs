@@ -404,9 +404,9 @@ namespace Brivelin.AECPlus.BatiRoof
                 foreach (RayXYZ current in rays.Rays)
                 {
                     RayXYZ rayXYZ = current.Clone() as RayXYZ;
-                    XL xL = current.Tag as XL;
-                    double width = xL.L.CrossSectionWidth;
-                    double height = xL.L.CrossSectionHeight;
+                    RafterPlacement xL = current.Tag as RafterPlacement;
+                    double width = xL.Rafter.CrossSectionWidth;
+                    double height = xL.Rafter.CrossSectionHeight;
                     PlanePN planePN = null;
                     // Same offset rule as GetHeightOffset. The raised Org moves the beam up, while
                     // planePN stays at the unraised Org for the valley, hip or ridge saw.
@@ -427,16 +427,16 @@ namespace Brivelin.AECPlus.BatiRoof
                     // Members no longer than their cross-section height get no beam node.
                     if (rayXYZ.Dir.Length > height)
                     {
-                        Matrix34 axis = xL.L.GetMatrixFromAxis(rayXYZ.Org, rayXYZ.End);
-                        xL.M = axis;
+                        Matrix34 axis = xL.Rafter.GetMatrixFromAxis(rayXYZ.Org, rayXYZ.End);
+                        xL.Transform = axis;
                         NcNode ncNode = new NcTree().Root.CreateBeamNode(true, ResourceHelper.GetString(SL.L(195641)), axis, eAxisPosture.z0, rayXYZ.Dir.Length, width, height, 1);
                         if (ncNode != null)
                         {
                             ncNode.Typ = 10006;
-                            // The node and XL.hh point at each other through Tag, so later steps
+                            // The node and RafterPlacement.hh point at each other through Tag, so later steps
                             // can go from node to ray and back.
                             ncNode.Tag = current;
-                            xL.hh = ncNode;
+                            xL.Node = ncNode;
                             if (planePN != null)
                             {
                                 NcNode ncNode2 = CncSaws.CNC_PlaceSawValleyHipRidge(ncNode, rayXYZ.Org, planePN, null);
@@ -454,12 +454,12 @@ namespace Brivelin.AECPlus.BatiRoof
         {
             try
             {
-                XL xL = ray.Tag as XL;
+                RafterPlacement xL = ray.Tag as RafterPlacement;
                 if (xL == null)
                 {
                     return false;
                 }
-                RayXYZArray rayXYZArray = xL.hk.Crease.GetEdges(false);
+                RayXYZArray rayXYZArray = xL.Surface.Crease.GetEdges(false);
                 int num = points.Count - 1;
                 int num2 = -1;
                 int num3 = -1;
@@ -563,9 +563,9 @@ namespace Brivelin.AECPlus.BatiRoof
                 }
                 foreach (RayXYZ current in rays.Rays)
                 {
-                    XL xL = current.Tag as XL;
-                    double crossSectionWidth = xL.L.CrossSectionWidth;
-                    double crossSectionHeight = xL.L.CrossSectionHeight;
+                    RafterPlacement xL = current.Tag as RafterPlacement;
+                    double crossSectionWidth = xL.Rafter.CrossSectionWidth;
+                    double crossSectionHeight = xL.Rafter.CrossSectionHeight;
                     PlanePN planePN = new PlanePN(current.Org, Vector3.Normalize(new Vector3(-current.Dir.y, current.Dir.x, 0.0)));
                     PlanePN planePN2 = new PlanePN(planePN);
                     planePN2.InParallelDisplace(0.5 * crossSectionWidth * num);
@@ -615,8 +615,8 @@ namespace Brivelin.AECPlus.BatiRoof
                                 current.Dir.CopyValuesFrom(vector3List3 - vector3List2);
                                 // Either end edge may be null if the end point carried no edge
                                 // tag.
-                                xL.hj = new AL(garmeZoEdge, garmeZoEdge2);
-                                xL.hh = ncNode;
+                                xL.Union = new AL(garmeZoEdge, garmeZoEdge2);
+                                xL.Node = ncNode;
                                 ncNode.Tag = current;
                             }
                         }

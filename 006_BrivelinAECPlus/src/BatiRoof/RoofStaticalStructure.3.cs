@@ -111,8 +111,8 @@ namespace Brivelin.AECPlus.BatiRoof
                         {
                             continue;
                         }
-                        BeamRafter beamMember = (T_npray.Tag as XL).L;
-                        BeamRafter beamMember2 = (C_rafRay.Tag as XL).L;
+                        BeamRafter beamMember = (T_npray.Tag as RafterPlacement).Rafter;
+                        BeamRafter beamMember2 = (C_rafRay.Tag as RafterPlacement).Rafter;
                         ParaRidgeLap paraBarefacedVert = new ParaRidgeLap();
                         paraBarefacedVert.Length = paraBaseSaw.locPt.x;
                         // The house depth of the lap is the height of the opposite rafter, not of
@@ -418,8 +418,8 @@ namespace Brivelin.AECPlus.BatiRoof
             while (enumerator.MoveNext())
             {
                 BeamRafter beamRafter = (BeamRafter)enumerator.Current;
-                XL T_xl = new XL();
-                T_xl.L = beamRafter;
+                RafterPlacement T_xl = new RafterPlacement();
+                T_xl.Rafter = beamRafter;
                 // The rafter's global matrix is brought into the crease's local frame, so the
                 // crease plane is z = 0.
                 Matrix34 matrix = beamRafter.Bough.ComputeGlobalMatrix() * baseRoofCrease.tempGlobalMatrixInv;
@@ -464,8 +464,8 @@ namespace Brivelin.AECPlus.BatiRoof
             while (enumerator.MoveNext())
             {
                 BeamRafter beamRafter = (BeamRafter)enumerator.Current;
-                XL T_xl = new XL();
-                T_xl.L = beamRafter;
+                RafterPlacement T_xl = new RafterPlacement();
+                T_xl.Rafter = beamRafter;
                 Matrix34 matrix = beamRafter.Bough.ComputeGlobalMatrix() * baseRoofCrease.tempGlobalMatrixInv;
                 // The ray length is the rafter's first parameter (its length), clamped to at least
                 // 0.001 so the direction never becomes zero.
@@ -521,11 +521,11 @@ namespace Brivelin.AECPlus.BatiRoof
                     if (L(rayXYZ, rayXYZArray4) == null)
                     {
                         bool flag = false;
-                        XL xL = rayXYZ.Tag as XL;
+                        RafterPlacement xL = rayXYZ.Tag as RafterPlacement;
                         foreach (RayXYZ rayXYZ2 in rayXYZArray4.Rays)
                         {
-                            XL xL2 = rayXYZ2.Tag as XL;
-                            if (xL.L != null && xL.L.Equals(xL2.L))
+                            RafterPlacement xL2 = rayXYZ2.Tag as RafterPlacement;
+                            if (xL.Rafter != null && xL.Rafter.Equals(xL2.Rafter))
                             {
                                 flag = true;
                                 break;
@@ -540,8 +540,8 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             foreach (RayXYZ rayXYZ3 in rayXYZArray4.Rays)
             {
-                XL xL3 = rayXYZ3.Tag as XL;
-                int aHI = baseObjectCollList4.Add(xL3.L);
+                RafterPlacement xL3 = rayXYZ3.Tag as RafterPlacement;
+                int aHI = baseObjectCollList4.Add(xL3.Rafter);
             }
             return L(baseRoofCrease, baseObjectCollList4, null, null, rayXYZArray);
         }
@@ -584,9 +584,9 @@ namespace Brivelin.AECPlus.BatiRoof
                                     // its ends, so one rafter can be cut at both ends.
                                     if ((Vector3)garmeZoEdge == (Vector3)T_al.gn || (Vector3)garmeZoEdge == (Vector3)T_al.M)
                                     {
-                                        XL T_xl = rayXYZ.Tag as XL;
+                                        RafterPlacement T_xl = rayXYZ.Tag as RafterPlacement;
                                        
-                                        int aHI = ncBaseObjCollection.Add((NcBaseObj)T_xl.hh);
+                                        int aHI = ncBaseObjCollection.Add((NcBaseObj)T_xl.Node);
 
                                         // Types 6/7 flag one end and 8/9 the other. The flags feed
                                         // the naming step below.
@@ -595,13 +595,13 @@ namespace Brivelin.AECPlus.BatiRoof
                                             case 6:
                                             case 7:
                                                 {
-                                                    T_xl.hm = true;
+                                                    T_xl.FirstFlag = true;
                                                     break;
                                                 }
                                             case 8:
                                             case 9:
                                                 {
-                                                    T_xl.hn = true;
+                                                    T_xl.SecondFlag = true;
                                                     break;
                                                 }
                                         }
@@ -616,22 +616,22 @@ namespace Brivelin.AECPlus.BatiRoof
                         IEnumerator enumerator3 = rafterAxisList.Rays.GetEnumerator();
                         while (enumerator3.MoveNext())
                         {
-                            XL xl = ((RayXYZ)enumerator3.Current).Tag as XL;
-                            if (xl != null && xl.L != null)
+                            RafterPlacement xl = ((RayXYZ)enumerator3.Current).Tag as RafterPlacement;
+                            if (xl != null && xl.Rafter != null)
                             {
-                                if (xl.hm && xl.hn)
+                                if (xl.FirstFlag && xl.SecondFlag)
                                 {
-                                    xl.L.Bough.Name = ic;
+                                    xl.Rafter.Bough.Name = ic;
                                 }
-                                else if (xl.hm && !xl.hn)
+                                else if (xl.FirstFlag && !xl.SecondFlag)
                                 {
-                                    xl.L.Bough.Name = ib;
+                                    xl.Rafter.Bough.Name = ib;
                                 }
-                                else if (!xl.hm && xl.hn)
+                                else if (!xl.FirstFlag && xl.SecondFlag)
                                 {
-                                    xl.L.Bough.Name = id;
+                                    xl.Rafter.Bough.Name = id;
                                 }
-                                ((BConstructionalElement)xl.L).ConstructSolidGeometry();
+                                ((BConstructionalElement)xl.Rafter).ConstructSolidGeometry();
                             }
                         }
                     }

@@ -50,13 +50,13 @@ namespace Brivelin.AECPlus.BatiRoof
                             if (this.L(ray, excludedRays, true, 0.005) == null)
                             {
                                 RayXYZ localRay = RayXYZ.TransCoordinates(ray, creaseMatrix);
-                                XL sourceTag = ray.Tag as XL;
-                                XL tag = new XL();
+                                RafterPlacement sourceTag = ray.Tag as RafterPlacement;
+                                RafterPlacement tag = new RafterPlacement();
                                 // sourceTag is dereferenced without a check, so every incoming ray
-                                // must carry an XL tag. Otherwise the method logs and returns
+                                // must carry an RafterPlacement tag. Otherwise the method logs and returns
                                 // null.
-                                tag.L = sourceTag.L;
-                                tag.hk = surface;
+                                tag.Rafter = sourceTag.Rafter;
+                                tag.Surface = surface;
                                 localRay.Tag = tag;
                                 clippedRays.Add(localRay);
                             }
@@ -86,7 +86,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                             if (startEdge != null || endEdge != null)
                             {
-                                (ray.Tag as XL).hj = new AL(startEdge, endEdge);
+                                (ray.Tag as RafterPlacement).Union = new AL(startEdge, endEdge);
                             }
                         }
                     }
@@ -108,7 +108,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     RayXYZ candidate = (RayXYZ)validEnumerator.Current;
                     // Rays left without an hh geometry could not be laid out and are left out of
                     // the result.
-                    if ((candidate.Tag as XL).hh != null)
+                    if ((candidate.Tag as RafterPlacement).Node != null)
                     {
                         validRays.Add(candidate);
                     }
@@ -156,11 +156,11 @@ namespace Brivelin.AECPlus.BatiRoof
                 IEnumerator enumerator = rays.Rays.GetEnumerator();
                 while (enumerator.MoveNext())
                 {
-                    XL tag = ((RayXYZ)enumerator.Current).Tag as XL;
+                    RafterPlacement tag = ((RayXYZ)enumerator.Current).Tag as RafterPlacement;
                     // The translation is appended to any movements already on the geometry.
                     // Calling this twice on the same rays lifts them twice.
-                    int movementIndex = tag.hh.Movements.Add(new NcMovementTranslation(new Vector3(0.0, 0.0, levelZ)));
-                    bool computed = tag.hh.ComputeMovementsAndParameter();
+                    int movementIndex = tag.Node.Movements.Add(new NcMovementTranslation(new Vector3(0.0, 0.0, levelZ)));
+                    bool computed = tag.Node.ComputeMovementsAndParameter();
                 }
             }
         }
@@ -274,8 +274,8 @@ namespace Brivelin.AECPlus.BatiRoof
                 while (rafterEnumerator.MoveNext())
                 {
                     RayXYZ rafterRay = (RayXYZ)rafterEnumerator.Current;
-                    XL tag = rafterRay.Tag as XL;
-                    BaseNcBeamProperties beamProperties = new BaseNcBeamProperties(tag.L.BeamProperties, tag.hh);
+                    RafterPlacement tag = rafterRay.Tag as RafterPlacement;
+                    BaseNcBeamProperties beamProperties = new BaseNcBeamProperties(tag.Rafter.BeamProperties, tag.Node);
                     BeamRafter rafter = crease.T(hz.Document, beamProperties);
                     int childIndex = beamArea.AddChildElement(rafter, false);
                 }
@@ -414,8 +414,8 @@ namespace Brivelin.AECPlus.BatiRoof
                 while (rafterEnumerator.MoveNext())
                 {
                     BeamRafter rafter = (BeamRafter)rafterEnumerator.Current;
-                    XL tag = new XL();
-                    tag.L = rafter;
+                    RafterPlacement tag = new RafterPlacement();
+                    tag.Rafter = rafter;
                     Matrix34 rafterMatrix = rafter.Bough.ComputeGlobalMatrix();
                     RayXYZ rafterRay = new RayXYZ(false, rafterMatrix.Origin, rafterMatrix.MultNormalNotNormalize(axisX), tag);
                     // Only the plan direction matters for the intersection with the target axis. z
@@ -478,9 +478,9 @@ namespace Brivelin.AECPlus.BatiRoof
                     while (rayEnumerator.MoveNext())
                     {
                         RayXYZ cutRay = (RayXYZ)rayEnumerator.Current;
-                        XL cutTag = cutRay.Tag as XL;
-                        int movementIndex = cutTag.hh.Movements.Add(new NcMovementTranslation(new Vector3(0.0, 0.0, levelZ)));
-                        BaseNcBeamProperties beamProperties = new BaseNcBeamProperties(cutTag.L.BeamProperties, cutTag.hh);
+                        RafterPlacement cutTag = cutRay.Tag as RafterPlacement;
+                        int movementIndex = cutTag.Node.Movements.Add(new NcMovementTranslation(new Vector3(0.0, 0.0, levelZ)));
+                        BaseNcBeamProperties beamProperties = new BaseNcBeamProperties(cutTag.Rafter.BeamProperties, cutTag.Node);
                         BeamRafter newRafter = new BeamRafter(src.Document, beamProperties);
                         cutRay.Org.z += levelZ;
                         // The new rafter is not added to the document tree here. It carries its
@@ -554,7 +554,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
         }
 
-        private void L(bool flag, XL tag, TiePiece tiePiece, RayXYZ ray, ref PlanePN plane)
+        private void L(bool flag, RafterPlacement tag, TiePiece tiePiece, RayXYZ ray, ref PlanePN plane)
         {
             try
             {
@@ -565,7 +565,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 double tolerance = 0.001;
                 double supportHeight = tiePiece.SupportHeight;
                 double height = tiePiece.Height;
-                Crease crease = tag.hl.CreaseProperties.Data;
+                Crease crease = tag.Crease.CreaseProperties.Data;
                 TemplatePurlin purlin = null;
                 IEnumerator purlinEnumerator = ((CollectionBase)crease.Purlins).GetEnumerator();
                 while (purlinEnumerator.MoveNext())
@@ -585,7 +585,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                 if (purlin == null) return;
 
-                Line3 referenceEdge = (tag.hl.FindParent(typeof(BaseRoofSection)) as BaseRoofSection).SectionProperties.Data.ReferenceEdge;
+                Line3 referenceEdge = (tag.Crease.FindParent(typeof(BaseRoofSection)) as BaseRoofSection).SectionProperties.Data.ReferenceEdge;
                 Vector3 edgeDirection = referenceEdge.p2 - referenceEdge.p1;
                 // The normal lies in plan and points left of the reference edge. The plane point
                 // is offset along it by the purlin ground distance plus its x size, taken at the

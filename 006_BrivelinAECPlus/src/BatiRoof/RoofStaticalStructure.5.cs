@@ -87,17 +87,17 @@ namespace Brivelin.AECPlus.BatiRoof
             // this is done before the end points are taken.
             if (location == eTiePieceLocation.eBetween)
             {
-               A.XL startBeam = startPlane.Tag as A.XL;
-               A.XL endBeam = endPlane.Tag as A.XL;
+               A.RafterPlacement startBeam = startPlane.Tag as A.RafterPlacement;
+               A.RafterPlacement endBeam = endPlane.Tag as A.RafterPlacement;
                this.L(true, startBeam, tiePiece, axis, ref startPlane);
                this.L(true, endBeam, tiePiece, axis, ref endPlane);
             }
             Vector3 start = axis.InterSection(startPlane);
             Vector3 end = axis.InterSection(endPlane);
-            A.XL neighbour = startPlane.Tag as A.XL;
+            A.RafterPlacement neighbour = startPlane.Tag as A.RafterPlacement;
             if (neighbour == null)
             {
-               neighbour = endPlane.Tag as A.XL;
+               neighbour = endPlane.Tag as A.RafterPlacement;
             }
             if (neighbour != null)
             {
@@ -106,7 +106,7 @@ namespace Brivelin.AECPlus.BatiRoof
                   // The side offset becomes the mean of the piece width and the beam width.
                   // Example: 0.08 and 0.12 give 0.10. If the beam has no readable width, the piece
                   // width is kept.
-                  width = 0.5 * (width + neighbour.L.NcBeamProperties.Width);
+                  width = 0.5 * (width + neighbour.Rafter.NcBeamProperties.Width);
                }
                catch
                {

@@ -136,8 +136,8 @@ namespace A
         {
             try
             {
-                // The ray's tag must be an XL, otherwise the cast fails, is logged and gives null.
-                return ((aor.Tag as XL).aml);
+                // The ray's tag must be an RafterPlacement, otherwise the cast fails, is logged and gives null.
+                return ((aor.Tag as RafterPlacement).Union);
             }
             catch (Exception ex)
             {
@@ -161,7 +161,7 @@ namespace A
 
 
         /// <summary>
-        /// Returns true only when the node's ray carries an XL with an AL; otherwise aor and aml
+        /// Returns true only when the node's ray carries an RafterPlacement with an AL; otherwise aor and aml
         /// may be left null.
         /// </summary>
         public static bool FindAxisList(NcNode pNcNode, out RayXYZ aor, out AL aml)
@@ -172,8 +172,8 @@ namespace A
             try
             {
                 aor = pNcNode.Tag as RayXYZ;
-                XL x = aor.Tag as XL;
-                aml = x.aml;
+                RafterPlacement x = aor.Tag as RafterPlacement;
+                aml = x.Union;
                 return aml !=null;
             }
             catch (Exception ex)

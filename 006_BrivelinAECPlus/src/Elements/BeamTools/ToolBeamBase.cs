@@ -18,6 +18,7 @@ using Brivelin.AECPlus.Elements.Roof;
 using GarmeZo;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.AECPlus.BatiRoof;
+using A;
 using Cursor = Brivelin.CyCore.Cursors.Cursor;
 
 namespace Brivelin.AECPlus.Elements.BeamTools
@@ -379,8 +380,8 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                             // the list of hit positions that the jack rafters below use.
                             foreach (RayXYZ ray in rss.L(rafterCrease, bl, anh, hitPosAll).Rays)
                             {
-                                XL il = ray.Tag as XL;
-                                BaseNcBeamProperties trimmerProps = new BaseNcBeamProperties(il.L.BeamProperties, il.hh);
+                                RafterPlacement il = ray.Tag as RafterPlacement;
+                                BaseNcBeamProperties trimmerProps = new BaseNcBeamProperties(il.Rafter.BeamProperties, il.Node);
                                 BeamRafter trimmer = rafterCrease.T(document, trimmerProps);
                                 trimmer.Document = Document;
                                 trimmer.ConstructSolidGeometry();
@@ -397,7 +398,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                                 foreach (RayXYZ ray in hitPosAll.Rays)
                                 {
                                     IL il = ray.Tag as IL;
-                                    BaseNcBeamProperties jrProps = new BaseNcBeamProperties(BeamTrimmerJoint.YL(il.L, il.hq), il.hh);
+                                    BaseNcBeamProperties jrProps = new BaseNcBeamProperties(BeamTrimmerJoint.YL(il.Rafter, il.hq), il.Node);
                                     BeamTrimmerJoint jackRafter = new BeamTrimmerJoint(document, jrProps);
                                     jackRafter.Document = Document;
                                     jackRafter.ConstructSolidGeometry();

@@ -440,8 +440,8 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                         var rayResult = staticalStructure.L( bCrease, clist, acList, rayIntersectArray );
                         foreach ( RayXYZ ray in rayResult.Rays )
                         {
-                            XL rafterTag = ray.Tag as XL;
-                            BaseNcBeamProperties xlProps = new BaseNcBeamProperties( rafterTag.L.BeamProperties, rafterTag.hh );
+                            RafterPlacement rafterTag = ray.Tag as RafterPlacement;
+                            BaseNcBeamProperties xlProps = new BaseNcBeamProperties( rafterTag.Rafter.BeamProperties, rafterTag.Node );
                             BeamRafter beamrafter = bCrease.T( document, xlProps );
                             beamrafter.Document = Document;
                             beamrafter.ConstructSolidGeometry();

@@ -481,11 +481,11 @@ namespace Brivelin.AECPlus.Elements.Beams
                     RayXYZArray raysCenter = structure.P(roofCrease, sparren);
                     if (raysCenter.Rays.Count > 0)
                     {
-                        A.XL rayTag = raysCenter.Item(0).Tag as A.XL;
+                        A.RafterPlacement rayTag = raysCenter.Item(0).Tag as A.RafterPlacement;
                         NcTree tree = new NcTree();
                         // The rebuilt node goes into a fresh tree, so the rafter's Bough no longer
                         // belongs to its previous tree.
-                        this.Bough = tree.Root.AddClient(rayTag.hh);
+                        this.Bough = tree.Root.AddClient(rayTag.Node);
                     }
                 }
             }
