@@ -35,7 +35,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 /* Precondition */
                 RayXYZ tiePieceRay = tiePiece.Bough.Tag as RayXYZ;
                 if (tiePieceRay == null) return false;
-                A.EL el = tiePieceRay.Tag as A.EL;
+                A.TiePiecePlacement el = tiePieceRay.Tag as A.TiePiecePlacement;
                 if (el == null) return false;
                 double tolDist = 0.001;
 
@@ -123,9 +123,9 @@ namespace Brivelin.AECPlus.BatiRoof
                             }
                         }
                         //Cnc DrillPurlin
-                        if (el.ht.CreateDrillPurlin)
+                        if (el.TiePiece.CreateDrillPurlin)
                         {
-                            v.data = new ParaDrillingEvent(tiePiece, purlin, el.ht.DrillDiameterPurlin);
+                            v.data = new ParaDrillingEvent(tiePiece, purlin, el.TiePiece.DrillDiameterPurlin);
                             (v.data as ParaDrillingEvent).isAutoCnc = true;
                             AECEvents.FireOnPlaceCnc(this, v);
                             if (v.returnedData != null)

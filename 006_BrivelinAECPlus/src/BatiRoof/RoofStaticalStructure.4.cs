@@ -299,7 +299,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     return true;
                 }
                 Matrix34 globalMatrix = crease.GetGlobalMatrix();
-                // The crease matrix and its inverse must be set before EL and before the rays are
+                // The crease matrix and its inverse must be set before TiePiecePlacement and before the rays are
                 // transformed, because both read these temp fields.
                 crease.tempGlobalMatrix = BaseBeamArea.YL(crease);
                 crease.tempGlobalMatrixInv = Matrix34.Invert(crease.tempGlobalMatrix);

@@ -150,7 +150,7 @@ namespace Brivelin.AECPlus.BatiRoof
                   {
                      case eTiePieceAlignment.eMiddle:
                         {
-                           axis.Tag = new A.EL(tiePiece, startPlane, endPlane);
+                           axis.Tag = new A.TiePiecePlacement(tiePiece, startPlane, endPlane);
                            axes.Add(axis);
                            break;
                         }
@@ -162,20 +162,20 @@ namespace Brivelin.AECPlus.BatiRoof
                            RayXYZ secondAxis = new RayXYZ(axis);
                            secondAxis.Org += region.gs.Normal * width;
                            axis.Org -= region.gs.Normal * width;
-                           A.EL firstTag = new A.EL(tiePiece, startPlane, endPlane);
-                           A.EL secondTag = new A.EL(tiePiece, startPlane, endPlane);
+                           A.TiePiecePlacement firstTag = new A.TiePiecePlacement(tiePiece, startPlane, endPlane);
+                           A.TiePiecePlacement secondTag = new A.TiePiecePlacement(tiePiece, startPlane, endPlane);
                            axis.Tag = firstTag;
                            axes.Add(axis);
                            secondAxis.Tag = secondTag;
                            axes.Add(secondAxis);
-                           firstTag.hv = secondTag;
-                           secondTag.hv = firstTag;
+                           firstTag.Parent = secondTag;
+                           secondTag.Parent = firstTag;
                            break;
                         }
                      case eTiePieceAlignment.eLeft:
                         {
                            axis.Org += region.gs.Normal * width;
-                           axis.Tag = new A.EL(tiePiece, startPlane, endPlane);
+                           axis.Tag = new A.TiePiecePlacement(tiePiece, startPlane, endPlane);
                            axes.Add(axis);
                            break;
                         }
@@ -183,7 +183,7 @@ namespace Brivelin.AECPlus.BatiRoof
                      default:
                         {
                            axis.Org -= region.gs.Normal * width;
-                           axis.Tag = new A.EL(tiePiece, startPlane, endPlane);
+                           axis.Tag = new A.TiePiecePlacement(tiePiece, startPlane, endPlane);
                            axes.Add(axis);
                            break;
                         }
@@ -411,10 +411,10 @@ namespace Brivelin.AECPlus.BatiRoof
                   length += gapAfter;
                }
             }
-            A.IL topTag = new A.IL(eTrimmerLocation.top, tag.gw, tag.L, topJoint, layerIndex);
-            A.IL bottomTag = new A.IL(eTrimmerLocation.bottom, tag.gw, tag.L, bottomJoint, layerIndex);
-            A.IL leftTag = new A.IL(eTrimmerLocation.left, tag.gw, tag.L, leftJoint, layerIndex);
-            A.IL rightTag = new A.IL(eTrimmerLocation.right, tag.gw, tag.L, rightJoint, layerIndex);
+            A.TrimmerPlacement topTag = new A.TrimmerPlacement(eTrimmerLocation.top, tag.gw, tag.L, topJoint, layerIndex);
+            A.TrimmerPlacement bottomTag = new A.TrimmerPlacement(eTrimmerLocation.bottom, tag.gw, tag.L, bottomJoint, layerIndex);
+            A.TrimmerPlacement leftTag = new A.TrimmerPlacement(eTrimmerLocation.left, tag.gw, tag.L, leftJoint, layerIndex);
+            A.TrimmerPlacement rightTag = new A.TrimmerPlacement(eTrimmerLocation.right, tag.gw, tag.L, rightJoint, layerIndex);
             // The trimmers sit half their width inside the top and bottom edges of the bbox.
             topAxis = new RayXYZ(false, new Vector3(startX, bbox.max.y - (0.5 * trimmerJointWidth), 0.0), new Vector3(length, 0.0, 0.0), topTag);
             bottomAxis = new RayXYZ(false, new Vector3(startX, bbox.min.y + (0.5 * trimmerJointWidth), 0.0), new Vector3(length, 0.0, 0.0), bottomTag);
@@ -547,7 +547,7 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                NcNode node = (NcNode) enumerator3.Current;
                RayXYZ nodeAxis = node.Tag as RayXYZ;
-               (nodeAxis.Tag as A.IL).hh = node;
+               (nodeAxis.Tag as A.TrimmerPlacement).Node = node;
                trimmerAxes.Add(nodeAxis);
             }
          }
@@ -573,7 +573,7 @@ namespace Brivelin.AECPlus.BatiRoof
       /// <summary>
       /// Groups axes by their tie piece in order of first appearance, so group i matches
       /// tiePieces[i] and is also used as the layer index. Each layer is clipped at its own height.
-      /// Axes without an A.EL tag are dropped from the result, and empty groups add nothing.
+      /// Axes without an A.TiePiecePlacement tag are dropped from the result, and empty groups add nothing.
       /// </summary>
       private void ClipTiePieceAxes(A.CL section, ref RayXYZArray tiePieceAxes, ref RayXYZArray trimmerAxes)
       {
@@ -586,19 +586,19 @@ namespace Brivelin.AECPlus.BatiRoof
             while (enumerator.MoveNext())
             {
                RayXYZ current = (RayXYZ) enumerator.Current;
-               A.EL tag = current.Tag as A.EL;
+               A.TiePiecePlacement tag = current.Tag as A.TiePiecePlacement;
                if (tag == null)
                {
                   continue;
                }
-               int index = tiePieces.IndexOf(tag.ht);
+               int index = tiePieces.IndexOf(tag.TiePiece);
                if (index >= 0)
                {
                   groups[index].Add(current);
                }
                else
                {
-                  tiePieces.Add(tag.ht);
+                  tiePieces.Add(tag.TiePiece);
                   RayXYZArray group = new RayXYZArray();
                   group.Add(current);
                   groups.Add(group);
@@ -682,19 +682,19 @@ namespace Brivelin.AECPlus.BatiRoof
                while (enumerator.MoveNext())
                {
                   RayXYZ current = (RayXYZ) enumerator.Current;
-                  A.EL tag = current.Tag as A.EL;
+                  A.TiePiecePlacement tag = current.Tag as A.TiePiecePlacement;
                   if (tag != null)
                   {
                      // Each clipped ray gets a tag of its own, so the end data written below is
                      // not shared with rays cut from the same axis.
-                     current.Tag = tag.L();
+                     current.Tag = tag.Copy();
                   }
                }
                enumerator = axes.Rays.GetEnumerator();
                while (enumerator.MoveNext())
                {
                   RayXYZ current = (RayXYZ) enumerator.Current;
-                  A.EL tag = current.Tag as A.EL;
+                  A.TiePiecePlacement tag = current.Tag as A.TiePiecePlacement;
                   Line2 axisLine = new Line2(new Vector2(current.Org), new Vector2(current.End));
                   ILine2Enumerator enumerator4 = edges.GetEnumerator();
                   while (enumerator4.MoveNext())
@@ -705,9 +705,9 @@ namespace Brivelin.AECPlus.BatiRoof
                      if (!edge.IsParallelTo(axisLine) && axisLine.p1.OnLineSegment(edge.p1, edge.p2, true))
                      {
                         Vector2 direction = edge.p2 - edge.p1;
-                        tag.hu.L.Point = current.Org.Clone() as Vector3;
-                        tag.hu.L.Normal = Vector3.Normalize(new Vector3(-direction.y, direction.x, 0.0));
-                        tag.hu.go = edge;
+                        tag.Planes.L.Point = current.Org.Clone() as Vector3;
+                        tag.Planes.L.Normal = Vector3.Normalize(new Vector3(-direction.y, direction.x, 0.0));
+                        tag.Planes.go = edge;
                         break;
                      }
                   }
@@ -718,9 +718,9 @@ namespace Brivelin.AECPlus.BatiRoof
                      if (!edge.IsParallelTo(axisLine) && axisLine.p2.OnLineSegment(edge.p1, edge.p2, true))
                      {
                         Vector2 direction = edge.p2 - edge.p1;
-                        tag.hu.M.Point = current.End;
-                        tag.hu.M.Normal = Vector3.Normalize(new Vector3(-direction.y, direction.x, 0.0));
-                        tag.hu.gp = edge;
+                        tag.Planes.M.Point = current.End;
+                        tag.Planes.M.Normal = Vector3.Normalize(new Vector3(-direction.y, direction.x, 0.0));
+                        tag.Planes.gp = edge;
                         break;
                      }
                   }

@@ -187,16 +187,16 @@ namespace A
 
     internal class HL
     {
-        public PlanePN ppn0;
-        public PlanePN ppn1;
-        public object  oa0;
-        public object oa1;
+        public PlanePN L;
+        public PlanePN M;
+        public object  go;
+        public object gp;
 
 
         public HL(PlanePN P0, PlanePN P1)
         {
-            ppn0 = P0;
-            ppn1 = P1;
+            L = P0;
+            M = P1;
         }
     }
 }

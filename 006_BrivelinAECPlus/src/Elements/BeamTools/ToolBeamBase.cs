@@ -397,8 +397,8 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                             {
                                 foreach (RayXYZ ray in hitPosAll.Rays)
                                 {
-                                    IL il = ray.Tag as IL;
-                                    BaseNcBeamProperties jrProps = new BaseNcBeamProperties(BeamTrimmerJoint.YL(il.Rafter, il.hq), il.Node);
+                                    TrimmerPlacement il = ray.Tag as TrimmerPlacement;
+                                    BaseNcBeamProperties jrProps = new BaseNcBeamProperties(BeamTrimmerJoint.GetDefaultProperties(il.Element, il.Location), il.Node);
                                     BeamTrimmerJoint jackRafter = new BeamTrimmerJoint(document, jrProps);
                                     jackRafter.Document = Document;
                                     jackRafter.ConstructSolidGeometry();

@@ -452,8 +452,8 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                         {
                             foreach ( RayXYZ ray in rayIntersectArray.Rays )
                             {
-                                IL jointTag = ray.Tag as IL;
-                                BaseNcBeamProperties xlProps = new BaseNcBeamProperties( BeamTrimmerJoint.YL( jointTag.L, jointTag.hq ), jointTag.hh );
+                                TrimmerPlacement jointTag = ray.Tag as TrimmerPlacement;
+                                BaseNcBeamProperties xlProps = new BaseNcBeamProperties( BeamTrimmerJoint.GetDefaultProperties( jointTag.Element, jointTag.Location ), jointTag.Node );
                                 BeamTrimmerJoint bjoint = new BeamTrimmerJoint( document, xlProps );
                                 bjoint.Document = Document;
                                 bjoint.ConstructSolidGeometry();
