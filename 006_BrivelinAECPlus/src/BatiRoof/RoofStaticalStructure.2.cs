@@ -105,14 +105,14 @@ namespace Brivelin.AECPlus.BatiRoof
         {
             double num = 0.001;
             Vector3 vector = null;
-            Vector2 size = (ray.Tag as NL).ha.Size;
+            Vector2 size = (ray.Tag as PurlinPlacement).Purlin.Size;
             foreach (RayXYZ current in rays.Rays)
             {
                 if (!ray.Equals(current))
                 {
-                    Vector2 size2 = (current.Tag as NL).ha.Size;
+                    Vector2 size2 = (current.Tag as PurlinPlacement).Purlin.Size;
                     // Candidates must overlap this ray vertically. Each ray spans from Org.z down
-                    // by the y of its NL.ha.Size, with 0.001 slack on both bounds. Rays lying
+                    // by the y of its PurlinPlacement.ha.Size, with 0.001 slack on both bounds. Rays lying
                     // entirely above or below are not neighbours even if they meet in plan.
                     if (current.Org.z - size2.y <= ray.Org.z - num && current.Org.z + num >= ray.Org.z - size.y)
                     {
@@ -158,12 +158,12 @@ namespace Brivelin.AECPlus.BatiRoof
                 foreach (RayXYZ current in rays.Rays)
                 {
                     Vector3 end = current.End;
-                    NL nL = current.Tag as NL;
+                    PurlinPlacement nL = current.Tag as PurlinPlacement;
                     bool flag = false;
-                    RayXYZ neighbour = nL.he;
+                    RayXYZ neighbour = nL.FirstRay;
                     if (neighbour != null)
                     {
-                        // The neighbour stored in NL.he is used only if its End lies at this Org.
+                        // The neighbour stored in PurlinPlacement.he is used only if its End lies at this Org.
                         // Otherwise a matching ray is searched for among all rays.
                         if (current.Org.GetDistanceTo(neighbour.End) > 0.001)
                         {
@@ -192,7 +192,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             }
                         }
                     }
-                    neighbour = nL.hf;
+                    neighbour = nL.SecondRay;
                     if (neighbour != null)
                     {
                         if (end.GetDistanceTo(neighbour.Org) > 0.001)
@@ -220,9 +220,9 @@ namespace Brivelin.AECPlus.BatiRoof
                     }
                     // Solid geometry is rebuilt only when at least one saw was placed, and at most
                     // once per ray.
-                    if (flag && nL.hg != null)
+                    if (flag && nL.NodeElement != null)
                     {
-                        nL.hg.ConstructSolidGeometry();
+                        nL.NodeElement.ConstructSolidGeometry();
                     }
                 }
             }
@@ -238,11 +238,11 @@ namespace Brivelin.AECPlus.BatiRoof
                 foreach (RayXYZ rayXYZ in rays.Rays)
                 {
                     bool flag = false;
-                    NL nl = rayXYZ.Tag as NL;
-                    AL al = nl.hd as AL;
+                    PurlinPlacement nl = rayXYZ.Tag as PurlinPlacement;
+                    AL al = nl.Tag as AL;
                     if (al != null)
                     {
-                        if (nl.hg != null)
+                        if (nl.NodeElement != null)
                         {
                             if (al.gn != null)
                             {
@@ -260,7 +260,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             }
                             if (flag)
                             {
-                                nl.hg.ConstructSolidGeometry();
+                                nl.NodeElement.ConstructSolidGeometry();
                             }
                         }
                     }

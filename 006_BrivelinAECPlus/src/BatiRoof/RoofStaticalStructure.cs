@@ -63,7 +63,7 @@ namespace Brivelin.AECPlus.BatiRoof
 		/// </summary>
 		private RayXYZ CreatePurlinAxis(Matrix34 sectionMatrix, double length, int kind, int index, TemplatePurlin purlin, BaseRoofCrease crease)
 		{
-			A.NL a;
+			A.PurlinPlacement a;
 			Matrix34 matrix34;
 			Matrix34 purAxisMatrix;
 			RayXYZ rayXYZ;
@@ -73,7 +73,7 @@ namespace Brivelin.AECPlus.BatiRoof
 				// The purlin's own offset within the crease is applied first, then the section
 				// placement, so the axis origin ends up in world coordinates.
 				matrix34 = purAxisMatrix * sectionMatrix;
-				a = new A.NL(kind, matrix34, purlin, crease, index);
+				a = new A.PurlinPlacement(kind, matrix34, purlin, crease, index);
 				// The direction has the full reference-edge length along local X and is not
 				// normalized, so Dir.Length equals the purlin length.
 				rayXYZ = new RayXYZ(false, matrix34.Origin, matrix34.MultNormalNotNormalize(new Vector3(length, 0, 0)), a);
@@ -106,7 +106,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			Vector3 vector33;
 			RayXYZ rayXYZ2;
 			Vector3 vector34;
-			A.NL nL;
+			A.PurlinPlacement nL;
 			RayXYZ rayXYZ3;
 			GarmeZoEdge prevEdge;
 			try
@@ -267,9 +267,9 @@ namespace Brivelin.AECPlus.BatiRoof
 					}
 					// Kind 3 marks ridge purlins; CollectPurlinAxes does not clip these against
 					// surfaces.
-					nL = new A.NL(3, matrix342, purlin, crease);
+					nL = new A.PurlinPlacement(3, matrix342, purlin, crease);
 					purlin.ParentCrease = (RoofCrease)vSection;
-					nL.hc = true;
+					nL.Flag = true;
 					// The returned ray starts at the transformed frame origin, so its Org matches
 					// the matrix stored in its tag.
 					rayXYZ1.Org.CopyValuesFrom(matrix342.Origin);
@@ -301,8 +301,8 @@ namespace Brivelin.AECPlus.BatiRoof
 			bool flag2;
 			try
 			{
-				A.NL tag = axis.Tag as A.NL;
-				flag = (!this.FindCreaseSurfaceIntersections(axis, surfaces, ref points, tag.hb) ? false : true);
+				A.PurlinPlacement tag = axis.Tag as A.PurlinPlacement;
+				flag = (!this.FindCreaseSurfaceIntersections(axis, surfaces, ref points, tag.Crease) ? false : true);
 				if (!flag)
 				{
 					if (creases.Count > 1)
@@ -313,7 +313,7 @@ namespace Brivelin.AECPlus.BatiRoof
 							while (enumerator.MoveNext())
 							{
 								BaseRoofCrease baseRoofCrease = (BaseRoofCrease)enumerator.Current;
-								if (tag.hb.Equals(baseRoofCrease))
+								if (tag.Crease.Equals(baseRoofCrease))
 								{
 									continue;
 								}
@@ -587,9 +587,9 @@ namespace Brivelin.AECPlus.BatiRoof
 					while (enumerator.MoveNext())
 					{
 						RayXYZ current = (RayXYZ)enumerator.Current;
-						A.NL tag = current.Tag as A.NL;
-						tag.he = tag.he = null;
-						Vector2 size = tag.ha.Size;
+						A.PurlinPlacement tag = current.Tag as A.PurlinPlacement;
+						tag.FirstRay = tag.FirstRay = null;
+						Vector2 size = tag.Purlin.Size;
 						double length = current.Dir.Length;
 						IEnumerator enumerator1 = axes.Rays.GetEnumerator();
 						try
@@ -601,8 +601,8 @@ namespace Brivelin.AECPlus.BatiRoof
 								{
 									continue;
 								}
-								A.NL tag1 = rayXYZ.Tag as A.NL;
-								Vector2 vector2 = tag1.ha.Size;
+								A.PurlinPlacement tag1 = rayXYZ.Tag as A.PurlinPlacement;
+								Vector2 vector2 = tag1.Purlin.Size;
 								if (rayXYZ.Org.z - vector2.y > current.Org.z - single1)
 								{
 									continue;
@@ -636,7 +636,7 @@ namespace Brivelin.AECPlus.BatiRoof
 								double single3 = length - lambdaPlumb;
 								Vector3 vector31 = null;
 								GarmeZoEdge arg3i = null;
-								A.AL hd = tag.hd as A.AL;
+								A.AL hd = tag.Tag as A.AL;
 								if (hd != null)
 								{
 									// The piece to drop is the part on the smaller side of the
@@ -683,7 +683,7 @@ namespace Brivelin.AECPlus.BatiRoof
 													single4 = 0;
 													try
 													{
-														RoofSection parentSection = tag1.ha.ParentCrease.ParentSection;
+														RoofSection parentSection = tag1.Purlin.ParentCrease.ParentSection;
 														RoofSection roofSection = this.GetParentSection(arg3i.Info.NeighbourSurface);
 														if (parentSection.Equals(roofSection))
 														{
@@ -708,12 +708,12 @@ namespace Brivelin.AECPlus.BatiRoof
 											{
 												current.Org = new Vector3(vector3);
 												current.Dir = new Vector3(vector31);
-												tag.he = rayXYZ;
+												tag.FirstRay = rayXYZ;
 											}
 											else
 											{
 												current.Dir = vector3 - current.Org;
-												tag.hf = rayXYZ;
+												tag.SecondRay = rayXYZ;
 											}
 										}
 									}
@@ -863,10 +863,10 @@ namespace Brivelin.AECPlus.BatiRoof
 					while (enumerator1.MoveNext())
 					{
 						RayXYZ current = (RayXYZ)enumerator1.Current;
-						A.NL tag = current.Tag as A.NL;
+						A.PurlinPlacement tag = current.Tag as A.PurlinPlacement;
 						// Ridge axes are skipped here, so they never reach `axes` through this
 						// loop.
-						if (tag.T == 3)
+						if (tag.Kind == 3)
 						{
 							continue;
 						}
@@ -879,7 +879,7 @@ namespace Brivelin.AECPlus.BatiRoof
 						{
 							continue;
 						}
-						tag.hc = true;
+						tag.Flag = true;
 						int num1 = 0;
 						int num2 = 0;
 						this.TransformAndSortPoints(matrix344, ref vector2List, out num1, out num2);
@@ -898,7 +898,7 @@ namespace Brivelin.AECPlus.BatiRoof
 							Vector3 vector32 = matrix343.MultPoint(new Vector3(vector2List[num1 + 1].x, vector2List[num1 + 1].y, rayXYZ3.Org.z));
 							current.Org = vector31;
 							current.Dir = vector32 - vector31;
-							tag.hd = new A.AL(tag1, vector21);
+							tag.Tag = new A.AL(tag1, vector21);
 							this.ExtendAtEdge(true, tag1, current);
 							this.ExtendAtEdge(false, vector21, current);
 							rayXYZArray1.Add(current);
@@ -910,17 +910,17 @@ namespace Brivelin.AECPlus.BatiRoof
 							Vector3 vector34 = matrix343.MultPoint(new Vector3(vector2List[num3 + 1].x, vector2List[num3 + 1].y, rayXYZ3.Org.z));
 							tag1 = vector2List[num3].Tag as GarmeZoEdge;
 							vector21 = vector2List[num3 + 1].Tag as GarmeZoEdge;
-							A.NL nL = new A.NL(tag)
+							A.PurlinPlacement nL = new A.PurlinPlacement(tag)
 							{
-								hd = new A.AL(tag1, vector21)
+								Tag = new A.AL(tag1, vector21)
 							};
 							RayXYZ rayXYZ4 = new RayXYZ(true, vector33, vector34, nL);
 							this.ExtendAtEdge(true, tag1, rayXYZ4);
 							this.ExtendAtEdge(false, vector21, rayXYZ4);
 							rayXYZArray1.Add(rayXYZ4);
-							if (tag.hb != null)
+							if (tag.Crease != null)
 							{
-								tag.hb.tempPurlinAxisList.Add(rayXYZ4);
+								tag.Crease.tempPurlinAxisList.Add(rayXYZ4);
 							}
 							num3 += 2;
 						}

@@ -124,15 +124,15 @@ namespace A
 
     internal class AL
     {
-        public GarmeZoEdge ra0;
-        public GarmeZoEdge ra1;
+        public GarmeZoEdge gn;
+        public GarmeZoEdge M;
 
         public AL(GarmeZoEdge A1, GarmeZoEdge A2)
         {
-            ra0 = A1;
-            ra1 = A2;
+            gn = A1;
+            M = A2;
         }
-        public static AL FindAxisList(RayXYZ aor)
+        public static AL L(RayXYZ aor)
         {
             try
             {
@@ -145,7 +145,7 @@ namespace A
                 return null;
             }
         }
-        public static AL FindAxisList(NcNode pNcNode) 
+        public static AL L(NcNode pNcNode) 
         {
             try
             {
@@ -164,7 +164,7 @@ namespace A
         /// Returns true only when the node's ray carries an RafterPlacement with an AL; otherwise aor and aml
         /// may be left null.
         /// </summary>
-        public static bool FindAxisList(NcNode pNcNode, out RayXYZ aor, out AL aml)
+        public static bool L(NcNode pNcNode, out RayXYZ aor, out AL aml)
         {
             aor = null;
             aml = null;
