@@ -498,11 +498,11 @@ namespace Brivelin.AECPlus.BatiRoof
             }
         }
 
-        internal OL ko()
+        internal SectionUnionCollection ko()
         {
             try
             {
-                OL sectionPairs = new OL();
+                SectionUnionCollection sectionPairs = new SectionUnionCollection();
                 AECRoofElement roofElement = this.hz;
                 BaseObjectCollList sections = ((AECElement)roofElement).FindChildren(typeof(BaseRoofSection), true);
                 IIBaseObjectEnumerator sectionEnumerator = sections.GetEnumerator();
@@ -515,19 +515,19 @@ namespace Brivelin.AECPlus.BatiRoof
                         // A pair is stored only once for both directions. When the pair already
                         // exists and this section is not its gy side, the section is recorded on
                         // it as the other side.
-                        CL pair = sectionPairs.km(section, opposite);
+                        CL pair = sectionPairs.Find(section, opposite);
                         if (pair == null)
                         {
-                            int index = sectionPairs.L(section, opposite);
+                            int index = sectionPairs.Add(section, opposite);
                         }
                         else
                         {
-                            YL sectionPair = pair as YL;
+                            ParallelSectionUnion sectionPair = pair as ParallelSectionUnion;
                             if (sectionPair != null)
                             {
                                 if (!section.Equals(sectionPair.gy))
                                 {
-                                    sectionPair.P(section);
+                                    sectionPair.AddParallelSection(section);
                                 }
                             }
                         }
@@ -542,7 +542,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     BaseRoofSection single = (BaseRoofSection)sectionEnumerator.Current;
                     if (single.OpposideSection == null)
                     {
-                        int singleIndex = sectionPairs.L((CL)new GL(single));
+                        int singleIndex = sectionPairs.Add((CL)new GL(single));
                     }
                 }
                 return sectionPairs;

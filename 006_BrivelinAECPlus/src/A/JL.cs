@@ -1,0 +1,11 @@
+namespace A
+{
+    /// <summary>
+    /// Kind of surface plate: P the living (soffit) side, M the outer cladding.
+    /// </summary>
+    enum JL
+    {
+        P,
+        M
+    }
+}
