@@ -633,7 +633,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
 					switch (thetype)
 					{
-						case ePurlinLocationType.ePurlin1:
+						case ePurlinLocationType.eVertical:
 						default:
 
 							// Purlin on its bearing: plumb distance made vertical, plus the top of
@@ -645,7 +645,7 @@ namespace Brivelin.AECPlus.BatiRoof
 							theRes = plumbDis2 + pur2only_verticalDistance;							
 							break;
 
-						case ePurlinLocationType.ePurlin2:
+						case ePurlinLocationType.eRotatedLocal:
 
 							// ePurlin2 measures from the support height directly, without adding
 							// the purlin size.
@@ -876,7 +876,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			bool bIsInfPurAndNeedCut = false;
 			// Only the first crease on an ePurlin2 inferior purlin is notched, and only when the
 			// rafter is deeper than the purlin's plumb distance.
-			if(infpur.LocationType == ePurlinLocationType.ePurlin2 && dHeight > 0.0001 && intCrIndex == 0)
+			if(infpur.LocationType == ePurlinLocationType.eRotatedLocal && dHeight > 0.0001 && intCrIndex == 0)
 				bIsInfPurAndNeedCut = true;
 			if(bIsInfPurAndNeedCut)
 			{
@@ -1137,7 +1137,7 @@ namespace Brivelin.AECPlus.BatiRoof
 		/// </summary>
 		public static Matrix34 GetPurMatrix(TemplatePurlin pur, Crease cr)
 		{
-			if(pur.LocationType == ePurlinLocationType.ePurlin2)
+			if(pur.LocationType == ePurlinLocationType.eRotatedLocal)
 				pur.AngleX = cr.Pitch;
 			double piece = Util.DegreesToRadians(90.0 - Util.RadiansToDegrees(pur.AngleX));
 			if(pur.AngleX < 0.00001)
@@ -1153,7 +1153,7 @@ namespace Brivelin.AECPlus.BatiRoof
 		/// </summary>
 		public static Matrix34 GetPurAxisMatrix(TemplatePurlin pur, Crease cr)
 		{
-			if(pur.LocationType == ePurlinLocationType.ePurlin2)
+			if(pur.LocationType == ePurlinLocationType.eRotatedLocal)
 				pur.AngleX = cr.Pitch;
 			double piece = Util.DegreesToRadians(90.0 - Util.RadiansToDegrees(pur.AngleX));
 			if(pur.AngleX < 0.00001)
@@ -1225,7 +1225,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			// the purlin height.
 			if(!EavesHeightFix)
 			{
-				if(P.LocationType == ePurlinLocationType.ePurlin1)
+				if(P.LocationType == ePurlinLocationType.eVertical)
 				{
 					T = P.GroundDist * Util.Tan(Pitch) + GetHeightAboutWall() - GetVertWood(P.PlumbDis) - P.Size.y;
 				}
@@ -1236,7 +1236,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			}
 			else
 			{
-				if(P.LocationType == ePurlinLocationType.ePurlin1)
+				if(P.LocationType == ePurlinLocationType.eVertical)
 				{
 					T = EavesHeight + (Overhang + P.GroundDist) * Util.Tan(Pitch) - GetVertWood(P.PlumbDis)- P.Size.y;
 				}
@@ -1342,13 +1342,13 @@ namespace Brivelin.AECPlus.BatiRoof
  					ePurlinLocationType lox = pur.LocationType;
  					switch (lox)
  					{
-						case ePurlinLocationType.ePurlin1:
+						case ePurlinLocationType.eVertical:
  						{
  							double dis2 = (GetVertWood(pur.PlumbDis) + pur.SuppHeight + pur.Size.y - hAboutWall) / Util.Tan(Pitch);
  							pur.GroundDist = dis2;
  							break;
  						}
-						case ePurlinLocationType.ePurlin2:
+						case ePurlinLocationType.eRotatedLocal:
  						{							
  							double tan = Util.Tan(Pitch);
  							if(Util.Abs(tan) < 0.00001)
@@ -1891,11 +1891,11 @@ namespace Brivelin.AECPlus.BatiRoof
  			{
  				if(purlin == null)
  					return V;
-				if(purlin.LocationType == ePurlinLocationType.ePurlin1)
+				if(purlin.LocationType == ePurlinLocationType.eVertical)
  				{
  					V = new Vector2(purlin.GroundDist, purlin.SuppHeight + purlin.Size.y + plumbOffset);
  				}
-				else if(purlin.LocationType == ePurlinLocationType.ePurlin2)
+				else if(purlin.LocationType == ePurlinLocationType.eRotatedLocal)
  				{
  					V = new Vector2(purlin.GroundDist, purlin.SuppHeight + plumbOffset);
  				}
@@ -1922,11 +1922,11 @@ namespace Brivelin.AECPlus.BatiRoof
  			{
  				if(purlin == null)
  					return V;
-				if(purlin.LocationType == ePurlinLocationType.ePurlin1)
+				if(purlin.LocationType == ePurlinLocationType.eVertical)
  				{
  					V = new Vector2(purlin.GroundDist, purlin.SuppHeight + purlin.Size.y + plumbOffset);
  				}
-				else if(purlin.LocationType == ePurlinLocationType.ePurlin2)
+				else if(purlin.LocationType == ePurlinLocationType.eRotatedLocal)
  				{
  					V = new Vector2(purlin.GroundDist, purlin.SuppHeight + plumbOffset);
  				}

@@ -207,7 +207,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
           ResetTool();
         }
 
-        return Result.nothing;
+        return Result.GoOn;
       }
       catch (Exception e)
       {

@@ -210,7 +210,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
         PlanePN ppn = SnapPlanePN(out obj);
 
         if (ppn == null)
-          return Result.nothing;
+          return Result.GoOn;
 
         if (obj is Line3)
         {
@@ -231,10 +231,10 @@ namespace Brivelin.AECPlus.Elements.BeamTools
           if (tl3 != null)
             ppn.Point.Tag = tl3;
           else
-            return Result.nothing;
+            return Result.GoOn;
         }
         else
-          return Result.nothing;
+          return Result.GoOn;
 
         // The tag keeps the picked object with the plane, so SetCursorItems can copy it onto the
         // triangles.
@@ -244,7 +244,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
       catch (Exception e)
       {
         Logging.Log(this, e.StackTrace, LoggingType.Debug);
-        return Result.nothing;
+        return Result.GoOn;
       }
     }
 
