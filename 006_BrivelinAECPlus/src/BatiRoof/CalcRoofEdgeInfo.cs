@@ -9,7 +9,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.PrilaZo;
 using GarmeZo;
-using batiUtils;
 
 namespace Brivelin.AECPlus.BatiRoof
 {
@@ -243,7 +242,7 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                 // Any failure aborts the whole run with false; the edges that were already
                 // processed keep their partial results.
-                Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return false;
             }
         }
@@ -444,7 +443,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return null;
             }
         }
@@ -512,7 +511,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return false;
             }
         }

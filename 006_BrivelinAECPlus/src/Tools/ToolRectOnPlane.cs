@@ -4,9 +4,7 @@ using System.Windows.Forms;
 using Brivelin.CyMath;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyAEC.Types;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyGUI.Forms;
 
 namespace Brivelin.AECPlus.Tools
 {
@@ -46,7 +44,7 @@ namespace Brivelin.AECPlus.Tools
 	            return Result.Free;
             }        
     	
-            return Result.Continue;
+            return Result.GoOn;
 	       
         }
         public override void SetStatusbarText()

@@ -6,12 +6,10 @@ using System.Drawing;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.ViewInterface;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
 using Brivelin.CySolid;
-using Brivelin.CySolid.Elements;
 using Brivelin.CyNcStruct;
 using Brivelin.CyAEC.Elements;
 using Brivelin.AECPlus.Tools;
@@ -197,7 +195,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
             Referenceplane = null;
             RefEdge = null;
 
-            return Tool.Result.Continue;
+            return Tool.Result.GoOn;
         }
     }
 }

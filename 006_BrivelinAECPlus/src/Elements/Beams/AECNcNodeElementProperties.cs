@@ -15,8 +15,8 @@ namespace Brivelin.AECPlus.Elements.Beams
   using Brivelin.PrilaZo.Attributes;
   using Brivelin.PrilaZo.Configuration;
 
-  using Brivelin.AECPlus.Common;
   using Brivelin.AECPlus.Elements.Common;
+  using ResourceHelper = Brivelin.AECPlus.ResourceHelper;
 
   [Serializable]
   public abstract class AECNcNodeElementProperties : ComponentBaseProperties, ICyDialogDefaultsProvider, ICloneable, ICyDialogPreviewProvider, ISerializable

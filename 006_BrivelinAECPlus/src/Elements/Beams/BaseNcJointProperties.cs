@@ -2,16 +2,12 @@ using System;
 using System.Runtime.Serialization;
 using System.Windows.Forms;
 
-using Brivelin.AECPlus.Dialogs.PropertySheets;
-using Brivelin.AECPlus.Dialogs.PropPageViews;
 using Brivelin.AECPlus.Elements.Common;
-using Brivelin.AECPlus.Elements.SteelStructures;
 using Brivelin.AECPlus.Resources;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Text;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Controls.ChildObjects;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
@@ -382,7 +378,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
                     return 0;
                 }
@@ -395,7 +391,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
                 }
             }
         }
@@ -410,7 +406,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
                     return 0;
                 }
@@ -423,7 +419,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
                 }
             }
         }
@@ -438,7 +434,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
                     return 0;
                 }
@@ -451,7 +447,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
                 }
             }
         }
@@ -469,7 +465,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
                     return "";
                 }
@@ -482,7 +478,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception e)
                 {
-                    Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                    Logging.Log(this, e.StackTrace, LoggingType.Debug);
                 }
             }
         }
@@ -495,7 +491,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled); ;
+                Logging.Log(this, e.StackTrace, LoggingType.Debug); ;
             }
         }
 
@@ -511,7 +507,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
                 return true;
             }

@@ -10,14 +10,13 @@ namespace Brivelin.AECPlus.Elements.Common
 	using Brivelin.CyGUI.Controls;
 	using Brivelin.CyNcStruct;
 	using Brivelin.CyNcStruct.CAM;
-    using Brivelin.MeltaBex.Base;
-    using Brivelin.MeltaBex.View;
 	using Brivelin.CyMath;
 
 	using Brivelin.AECPlus.Elements.BeamTools;
 	using Brivelin.AECPlus.Elements.Beams;
 	using Infragistics.Win.Misc;
     using Infragistics.Win.UltraWinEditors;
+    using ResourceHelper = Brivelin.AECPlus.ResourceHelper;
 
     //=======================================================================
 

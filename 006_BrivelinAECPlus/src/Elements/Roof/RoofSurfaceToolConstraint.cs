@@ -7,7 +7,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 
-using Brivelin.CyNcStruct.Elements;
 
 using Brivelin.AECPlus.Elements.Beams;
 
@@ -109,7 +108,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
             catch (Exception aEx)
             {
-                Brivelin.PrilaZo.Logging.Log(this, aEx.StackTrace, Brivelin.PrilaZo.LoggingType.Exception);
+                Brivelin.PrilaZo.Logging.Log(this, aEx.StackTrace, Brivelin.PrilaZo.LoggingType.ExceptionCaught);
                 return false;
             }
         }

@@ -16,12 +16,10 @@ namespace DortaRo.Elements.BarElements
   using Brivelin.CyMath.Collections;
   using Brivelin.CyNcStruct;
   using Brivelin.CyNcStruct.CAM;
-  using Brivelin.CyNcStruct.NcKernel;
-  using Brivelin.CySolid.Primitives;
   using Brivelin.PrilaZo;
 
-  using DortaRo.Common;
-  using DortaRo.Elements;
+  using global::DortaRo.Common;
+  using global::DortaRo.Elements;
 
   /// <summary>
   /// Persisted bar cross-section settings that also build the beam node in the model tree.

@@ -3,39 +3,24 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyGUI.Dialogs;
-using Brivelin.CyMaObject;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Solid;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyNcStruct.Model3D.PolyForms;
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Colors;
-using PersonalUtility.Event;
 using System;
 using System.Windows.Forms;
 using DortaRo.Common.Tools;
 using DortaRo.Elements.BarElements;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyAEC.Elements.Wall;
-using Brivelin.CyControl;
 using Brivelin.AECPlus;
 using Brivelin.CySolid;
-using Brivelin.AECPlus.EventArgs;
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.EventArgs;
-using Brivelin.CyCore.EventArgs;
 using Brivelin.AECPlus.Elements.Roof;
-using Brivelin.CyPlatzhalter;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Workspace;
-using Brivelin.CyGUI.Commands;
-using Brivelin.CyGUI.Dialogs.ImportWizard;
 using GarmeZo;
-using Brivelin.CyCore.CAD.LayoutDesign;
 using Cursor = Brivelin.CyCore.Cursors.Cursor;
 using Application = Brivelin.CyCore.Application;
 
@@ -71,7 +56,7 @@ namespace DortaRo.Elements.BarTools
         /// but mProperties still keeps the object that was passed in.
         /// </summary>
         public BarToolBase(Document doc, BFoil foil, string undoText, Cursor cursor, ExclusiveMode exclusiveMode, BarBaseProperties barProps)   // Toolbase
-             : base(doc, foil, undoText, cursor, exclusiveMode, ToolPolygon.PolyType.NotClosed)
+             : base(doc, foil, undoText, cursor, exclusiveMode, ToolPolygon.PolyType.Open)
         {
             mProperties = barProps;
             mBarProps = mProperties as BarBaseProperties;
@@ -338,7 +323,7 @@ namespace DortaRo.Elements.BarTools
                         // oriented to rise, is turned 90° in the crease's local XY, giving a
                         // horizontal line at right angles to the edge.
                         double zDormer = (rr.FindParent(typeof(BaseRoofShape)) as BaseRoofShape).GetLevelZ();
-                        GarmeZoEdge r = (rSurface as AECRoofSurface).RoofSurface.FindEdge(OrientationType.bottom);
+                        GarmeZoEdge r = (rSurface as AECRoofSurface).RoofSurface.FindEdge(GarmeZoEdgeInfo.S1S1);
 
                         Matrix34 mat = rr.GetGlobalMatrix();
                         Matrix34 inv = Matrix34.Invert(mat);
@@ -540,15 +525,15 @@ namespace DortaRo.Elements.BarTools
 
         public override void Menu_CancelClick(object sender, EventArgs e)
         {
-            UpdateAllViews(ViewUpdateReason.Normal); // loescht Cursor im CurrentViewMap
-            document.ToolStack.Pop(Tool.Result.Ended);
+            UpdateAllViews(ViewUpdateReason.ClearCursor); // loescht Cursor im CurrentViewMap
+            document.ToolStack.Pop(Tool.Result.Done);
         }
 
         public override Tool.Result OnKeyDown(object sender, KeyEventArgs e, IViewMapGeo viewMap)
         {
             Tool.Result sdResult = base.OnKeyDown(sender, e, viewMap);
             if (e.KeyCode == Keys.Escape)
-                return Result.Cancel;
+                return Result.Abort;
 
             // Keys change the placement only after the first point is stored.
             if (Count > 0)

@@ -4,13 +4,8 @@ using System.Diagnostics;
 using System.Windows.Forms;
 
 using Brivelin.AECPlus;
-using Brivelin.AECPlus.Elements.AdaptivePanel;
-using Brivelin.AECPlus.Elements.CornerJointing;
-using Brivelin.AECPlus.Elements.Sheeting;
-using Brivelin.AECPlus.Elements.WallFloorCeiling;
 using Brivelin.AECPlus.GeoTools;
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.CyClick;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
@@ -20,7 +15,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.GeoMath;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.PrilaZo;
@@ -51,7 +45,7 @@ namespace DortaRo.Elements.MoveAndCopy
 		protected Matrix34 destinationMatrix = new Matrix34();
 
         public Tool3DMoveCopyBase(Brivelin.CyCore.Document doc, BFoil foil, string undoText, global::Brivelin.CyCore.Cursors.Cursor cursor, ExclusiveMode exclusiveMode)
-            : base(doc, foil, undoText, cursor, exclusiveMode, global::Brivelin.CyCore.Tools.ToolPolygon.PolyType.simple)
+            : base(doc, foil, undoText, cursor, exclusiveMode, global::Brivelin.CyCore.Tools.ToolPolygon.PolyType.Open)
 		{
             this.stepCount = 0;
 			CreateCursor();
@@ -232,7 +226,7 @@ namespace DortaRo.Elements.MoveAndCopy
 
 		public override void CreateCursor()
 		{
-			cursor = new MoveAndCopyCursor3D_InPlane(this);
+			cursor = new Cursor3dMoveCopy(this);
 		}
 
 		public void InitToolStack(string mainStatusText)
@@ -249,7 +243,7 @@ namespace DortaRo.Elements.MoveAndCopy
 			relMovements = new Vector3();
 			mObjects.Clear();
 			CntToCopy = 1;
-			return Tool.Result.__FWApp_NO_ERROR;
+			return Tool.Result.GoOn;
 		}
 
 		/// <summary>

@@ -1,13 +1,10 @@
 using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Primitives;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyGUI.Dialogs;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using DortaRo.Common.Tools;
-using DortaRo.Elements.Foils;
 
 namespace DortaRo.Elements.MoveAndCopy
 {
@@ -90,7 +87,7 @@ namespace DortaRo.Elements.MoveAndCopy
             if (4 == stepCount || 5 == stepCount)
             {
                 this.AxisList.Clear();
-                int index1 = this.AxisList.Add(AxisStart);
+                int index1 = this.AxisList.Add(RotationAxis);
             }
             if (5 == this.stepCount)
             {
@@ -138,7 +135,7 @@ namespace DortaRo.Elements.MoveAndCopy
         /// </summary>
         public override void CreateCursor()
         {
-            this.cursor = new Common.Tools.Cursor3dUniversalRotationAlongAxisHandle(this);
+            this.cursor = new Cursor3dRotateAxis(this);
         }
 
         /// <summary>
@@ -198,7 +195,7 @@ namespace DortaRo.Elements.MoveAndCopy
                     if (null == handlePointMatrix)
                     {
                         this.stepCount = 3;
-                        return Result.executed;
+                        return Result.Done;
                     }
                     this.angle = CalcAngleX(TargetPoint);
                     // The handle is turned so its zero angle points at the reference point; later
@@ -228,11 +225,11 @@ namespace DortaRo.Elements.MoveAndCopy
                 }
                 else
                     return ResetTool();
-                return Result.executed;
+                return Result.Done;
             }
             catch
             {
-                return Result.fatalError;
+                return Result.Abort;
             }
         }
     }

@@ -1,14 +1,11 @@
 using System;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Primitives;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyGUI.Dialogs;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using DortaRo.Common.Tools;
-using DortaRo.Elements.Foils;
 
 namespace DortaRo.Elements.MoveAndCopy
 {
@@ -127,7 +124,7 @@ namespace DortaRo.Elements.MoveAndCopy
         /// </summary>
         public override void CreateCursor()
         {
-            this.cursor = new Common.Tools.Cursor3dUniversalRotationInPlaneHandle(this);
+            this.cursor = new Cursor3dRotatePlane(this);
         }
 
         /// <summary>
@@ -178,7 +175,7 @@ namespace DortaRo.Elements.MoveAndCopy
                     if (null != this.referencePlane)
                         planeNormal.CopyValuesFrom(this.referencePlane.Normal);
                     else
-                        return Result.executed;
+                        return Result.Done;
                     stepCount = 3;
                     UniversalCursor3D.CursorFlags = 0;
                     UniversalCursor3D.CursorFlags = Common.Tools.Cursor3dUniversalFlags.crosswire;
@@ -208,7 +205,7 @@ namespace DortaRo.Elements.MoveAndCopy
                     // A direction point on the centre gives no direction; the click is ignored and
                     // step 4 repeats.
                     if (v.Length < 0.0001)
-                        return Result.executed;
+                        return Result.Done;
                     v.Normalize();
                     Vector3 zAxis = this.planeNormal;
                     // Y = Z x X completes a right-handed frame only if the direction lies in the
@@ -239,15 +236,15 @@ namespace DortaRo.Elements.MoveAndCopy
                     }
                     ResetTool();
                     // Unlike the other steps this returns cancelled after the reset.
-                    return Result.cancelled;
+                    return Result.Abort;
                 }
                 else
                     return ResetTool();
-                return Result.executed;
+                return Result.Done;
             }
             catch
             {
-                return Result.fatalError;
+                return Result.Abort;
             }
         }
     }

@@ -8,14 +8,15 @@ namespace DortaRo.Elements.Pages
     using Brivelin.CyNcStruct;
     using Brivelin.CyNcStruct.CAM;
     using Brivelin.PrilaZo;
-    using DortaRo.Elements.BarElements;
-    using DortaRo.Elements.BarTools;
+    using global::DortaRo.Elements.BarElements;
+    using global::DortaRo.Elements.BarTools;
     using System;
     using System.Collections;
     using System.Runtime.CompilerServices;
     using System.Windows.Forms;
     using Infragistics.Win.Misc;
     using Infragistics.Win.UltraWinTabControl;
+    using ResourceHelper = global::DortaRo.ResourceHelper;
 
     public partial class BarEleBasePage : CyUserDialogPage
     {
@@ -49,7 +50,7 @@ namespace DortaRo.Elements.Pages
         public override void PostInitialize()
         {
             base.PostInitialize();
-            this.Init_UI();
+            this.InitializeComponent();
         }
 
         private BarToolBase BarTool
@@ -87,7 +88,7 @@ namespace DortaRo.Elements.Pages
                         Brivelin.CySolid.Solid solid = geos[0].mCySolid.Clone() as Brivelin.CySolid.Solid;
                         Matrix34 m1 = Matrix34.Translation(0.0, 0.5 * data.Width, 1.0 * data.Height) * Matrix34.Scaling(1.0, 1.0 / data.Width, 1.0 / data.Height);
                         solid.Transform(new Matrix4(m1));
-                        barTool.T(solid);
+                        barTool.UniversalCursor3D.TheUnitBox = solid;
                     }
                     if (type == Keys.F5)
                     {
@@ -437,12 +438,12 @@ namespace DortaRo.Elements.Pages
             UpdateDialogDataResult result;
             if (this.updatingDialogData)
             {
-                return UpdateDialogDataResult.CompleteUpdate;
+                return UpdateDialogDataResult.NoOperation;
             }
             BarBaseProperties data = base.Data as BarBaseProperties;
             if (data == null)
             {
-                return UpdateDialogDataResult.Failure;
+                return UpdateDialogDataResult.DataTypeInvalid;
             }
             if (!updateDialogData)
             {
@@ -459,7 +460,7 @@ namespace DortaRo.Elements.Pages
                 this.I_WebThickness.Value = data.WebThickness;
                 this.ResetCrossSectionDirCursor((BarNcBaseProperties)data);
                 this.RefreshCrossSectionDirCursorVisble((BarNcBaseProperties) data);
-                result = UpdateDialogDataResult.Refresh;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -510,7 +511,7 @@ namespace DortaRo.Elements.Pages
                 {
                     Logging.Log(this, exception1.StackTrace, LoggingType.Warning);
                 }
-                result = UpdateDialogDataResult.Success;
+                result = UpdateDialogDataResult.DataValidated;
             }
             this.updatingDialogData = false;
             return result;

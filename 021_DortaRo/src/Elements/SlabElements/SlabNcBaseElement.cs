@@ -3,10 +3,8 @@ using System.Collections;
 using System.Drawing;
 using System.Runtime.Serialization;
 using Brivelin.AECPlus;
-using Brivelin.AECPlus.Common;
 using Brivelin.AECPlus.Elements;
 using Brivelin.AECPlus.Elements.Common;
-using Brivelin.AECPlus.Materials;
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Elements;
@@ -27,7 +25,6 @@ using Brivelin.CySolid.Collections;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
-using Brivelin.MeltaBex.Rendering;
 using DortaRo.Common.Tools;
 
 namespace DortaRo.Elements.SlabElements
@@ -119,7 +116,7 @@ namespace DortaRo.Elements.SlabElements
         {
             // Closing the alternatives page supplies no update data. Every other reason hands back
             // the element itself.
-            if (reason == Brivelin.CyAEC.Elements.TreeMutationReason.CloseModifyingAlternativesPage)
+            if (reason == Brivelin.CyAEC.Elements.TreeMutationReason.ExChanged)
                 return null;
             return this;
         }
@@ -160,7 +157,7 @@ namespace DortaRo.Elements.SlabElements
                     case DialogChangeReason.Selection: 
                         UpdateVisualizationMaterials();
                         break;
-                    case DialogChangeReason.Ok:
+                    case DialogChangeReason.ApplyData:
                         this.ConstructSolidGeometry();
                         this.visualizationObject = this.CreateVisualizationObject();
                         break;
@@ -210,13 +207,13 @@ namespace DortaRo.Elements.SlabElements
 
         public override bool IsMutableBy(Modifications modification)
         {
-            if (FlagSet.AnyFlagsSet(modification, Modifications.Position))
+            if (FlagSet.AnyFlagsSet(modification, (Modifications.MoveX | Modifications.MoveY | Modifications.MoveZ)))
                 return true;
-            if (FlagSet.AnyFlagsSet(modification, Modifications.Orientation))
+            if (FlagSet.AnyFlagsSet(modification, (Modifications.RotateX | Modifications.RotateY | Modifications.RotateZ)))
                 return true;
-            if (FlagSet.AnyFlagsSet(modification, Modifications.Size | Modifications.Material | Modifications.Profile))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.Transform | Modifications.AssignProperties | Modifications.Transform))
                 return true;
-            if (FlagSet.AnyFlagsSet(modification, Modifications.MinSize | Modifications.MaxSize | Modifications.Snapping))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.Transform | Modifications.Transform | Modifications.Snapping))
                 return true;
             return false;
         }
@@ -263,7 +260,7 @@ namespace DortaRo.Elements.SlabElements
                 {
                     // Contours set manually are drawn in plan with a 0.25-wide blue line, so they
                     // stand apart from generated ones.
-                    bool isManuel = this.NcBaseProperties.IsManuel(ComponentManuelFlags.Contour);
+                    bool isManuel = this.NcBaseProperties.IsManuel(ComponentManuelFlags.geometrical);
 
                     LineProperties lp = null;
                     if (isManuel)
@@ -277,13 +274,13 @@ namespace DortaRo.Elements.SlabElements
                         foreach (Poly3Ex polyEx in solid.FacesPolys())
                             if (polyEx.Contours.Count >= 1)
                                 viewMan.InsertPoly3Ex(this, polyEx, lp, new FillProperties(),
-                                    V2DObjectBehaviorFlags.VisibleInViewManr | V2DObjectBehaviorFlags.SelectableInViewManr |
+                                    V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable |
                                                     V2DObjectBehaviorFlags.UseFill);
                 }
                 else
                     if (viewMan is ViewManSection)
                     {
-                        FlagSet.AnyFlagsSet(this.NcBaseProperties.ManuelStatus, ComponentManuelFlags.Contour);
+                        FlagSet.AnyFlagsSet(this.NcBaseProperties.ManuelStatus, ComponentManuelFlags.geometrical);
                         AECEventArgs args = new AECEventArgs(viewMan, eAECEventArgsDescription.LineProperties);
                         // Section line style comes from whatever handler fills returnedData. When
                         // nothing answers with LineProperties, default properties are used.
@@ -415,6 +412,8 @@ namespace DortaRo.Elements.SlabElements
 
                     // Calculation polygons and the create-box event happen only when the tree
                     // produced solids.
+                    // The listed cut elements are subtracted from the new solids.
+                    NcElementUtils.DifferenceSolids(this);
                     NcElementUtils.CreateCalculationPolys2(this);
                     AECEvents.FireOnCreateBoxElement(this, new AECEventArgs(nodeSolids));
                 }
