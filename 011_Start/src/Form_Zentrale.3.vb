@@ -50,6 +50,8 @@ Partial Public Class Form_Zentrale
                             Aktion_Menu_Lizenzdatei_einlesen()
                         Case Else
                     End Select
+                Case "Menue_Testlizenz"
+                    Form_Allgemeines_Testlizenz.ShowDialog()
                 Case "Menue_Handbuch"
                     Aktion_Menu_Handbuch()
                 Case "Menue_MDI_schliessen"

@@ -21,10 +21,10 @@ namespace C1.CalcEngine
             }
         }
 
-        /// <summary>The value of the expression as a double; division by zero gives infinity.</summary>
+        /// <summary>The value of the expression as a double (an empty expression is 0); division by zero gives infinity.</summary>
         public object Evaluate()
         {
-            if (expression.Trim().Length == 0) throw new InvalidOperationException("Empty expression");
+            if (expression.Trim().Length == 0) return 0.0;
             using (var table = new DataTable { Locale = CultureInfo.InvariantCulture })
             {
                 var text = expression.Trim();
