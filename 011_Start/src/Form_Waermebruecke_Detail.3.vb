@@ -402,13 +402,13 @@ Partial Public Class Form_Waermebruecke_Detail
 
         With VB_Waermebruecke(Form_Guid_Nr)
 
-            If System.IO.File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureBoundary) Then UltraPictureBox1.Image = System.Drawing.Image.FromFile(VB_Version.TempPfad & "\" & .SystemPictures.PictureBoundary)
+            If System.IO.File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureBoundary) Then UltraPictureBox1.Image = System.Drawing.Image.FromFile(IO.Path.Combine(VB_Version.TempPfad, .SystemPictures.PictureBoundary))
 
-            If System.IO.File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureHatched) Then UltraPictureBox2.Image = System.Drawing.Image.FromFile(VB_Version.TempPfad & "\" & .SystemPictures.PictureHatched)
+            If System.IO.File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureHatched) Then UltraPictureBox2.Image = System.Drawing.Image.FromFile(IO.Path.Combine(VB_Version.TempPfad, .SystemPictures.PictureHatched))
 
-            If System.IO.File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureGradient) Then UltraPictureBox3.Image = System.Drawing.Image.FromFile(VB_Version.TempPfad & "\" & .SystemPictures.PictureGradient)
+            If System.IO.File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureGradient) Then UltraPictureBox3.Image = System.Drawing.Image.FromFile(IO.Path.Combine(VB_Version.TempPfad, .SystemPictures.PictureGradient))
 
-            If System.IO.File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureIsotherm) Then UltraPictureBox4.Image = System.Drawing.Image.FromFile(VB_Version.TempPfad & "\" & .SystemPictures.PictureIsotherm)
+            If System.IO.File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureIsotherm) Then UltraPictureBox4.Image = System.Drawing.Image.FromFile(IO.Path.Combine(VB_Version.TempPfad, .SystemPictures.PictureIsotherm))
 
 
         End With

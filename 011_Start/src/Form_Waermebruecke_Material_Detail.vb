@@ -74,7 +74,7 @@ Public Class Form_Waermebruecke_Material_Detail
                 ' Only an existing file is loaded. Image.FromFile keeps the file locked while the
                 ' image is in use.
                 If IO.File.Exists(VB_Version.TempPfad & "\" & .PictureMaterial) = True Then
-                    UltraPictureBox1.Image = Image.FromFile(VB_Version.TempPfad & "\" & .PictureMaterial)
+                    UltraPictureBox1.Image = Image.FromFile(IO.Path.Combine(VB_Version.TempPfad, .PictureMaterial))
                 End If
             End With
             Text_Name.Select()

@@ -215,12 +215,12 @@ Partial Public Class Form_Waermebruecke_einlesen
                                         ' Files are saved in TempPfad as
                                         ' "<GUID>.PictureBoundary.Png" and similar, and the entry
                                         ' then stores only the file name, not the path.
-                                        Bild_Waermedurchgang.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureBoundary.Png", Drawing.Imaging.ImageFormat.Png)
-                                        Bild_Temperaturverteilung.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureGradient.Png", Drawing.Imaging.ImageFormat.Png)
-                                        Bild_Schraffierung.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureHatched.Png", Drawing.Imaging.ImageFormat.Png)
-                                        Bild_Waermeflussvektoren.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureHeatFlow.Png", Drawing.Imaging.ImageFormat.Png)
-                                        Bild_Isothermen.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureIsotherm.Png", Drawing.Imaging.ImageFormat.Png)
-                                        Bild_TemTable.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureTemTable.Png", Drawing.Imaging.ImageFormat.Png)
+                                        Bild_Waermedurchgang.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureBoundary.Png"), Drawing.Imaging.ImageFormat.Png)
+                                        Bild_Temperaturverteilung.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureGradient.Png"), Drawing.Imaging.ImageFormat.Png)
+                                        Bild_Schraffierung.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureHatched.Png"), Drawing.Imaging.ImageFormat.Png)
+                                        Bild_Waermeflussvektoren.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureHeatFlow.Png"), Drawing.Imaging.ImageFormat.Png)
+                                        Bild_Isothermen.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureIsotherm.Png"), Drawing.Imaging.ImageFormat.Png)
+                                        Bild_TemTable.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureTemTable.Png"), Drawing.Imaging.ImageFormat.Png)
                                         .SystemPictures.PictureBoundary = .GUID & ".PictureBoundary.Png"
                                         .SystemPictures.PictureGradient = .GUID & ".PictureGradient.Png"
                                         .SystemPictures.PictureHatched = .GUID & ".PictureHatched.Png"
@@ -231,7 +231,7 @@ Partial Public Class Form_Waermebruecke_einlesen
                                             With VB_Waermebruecke(Bbr).InputDataAreaList(Each_ObO)
                                                 If .PictureMaterial <> "" Then
                                                     Dim Bild_Material = picReader(VB_Waermebruecke(Bbr).Bilddatei).GetPicture(.PictureMaterial)
-                                                    Bild_Material.Save(VB_Version.TempPfad & "\" & .GUID & "." & Each_ObO & ".PictureMaterial.Png", Drawing.Imaging.ImageFormat.Png)
+                                                    Bild_Material.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & "." & Each_ObO & ".PictureMaterial.Png"), Drawing.Imaging.ImageFormat.Png)
                                                     .PictureMaterial = .GUID & "." & Each_ObO & ".PictureMaterial.Png"
                                                 End If
                                             End With
@@ -240,26 +240,26 @@ Partial Public Class Form_Waermebruecke_einlesen
                                             With VB_Waermebruecke(Bbr).MaterialList(Each_ObO)
                                                 If .PictureMaterial <> "" Then
                                                     Dim Bild_Material = picReader(VB_Waermebruecke(Bbr).Bilddatei).GetPicture(.PictureMaterial)
-                                                    Bild_Material.Save(VB_Version.TempPfad & "\" & .GUID & "." & Each_ObO & ".PictureMaterial.Png", Drawing.Imaging.ImageFormat.Png)
+                                                    Bild_Material.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & "." & Each_ObO & ".PictureMaterial.Png"), Drawing.Imaging.ImageFormat.Png)
                                                     .PictureMaterial = .GUID & "." & Each_ObO & ".PictureMaterial.Png"
                                                 End If
                                             End With
                                         Next
                                         If .L2dCalculation.Picture <> "" Then
                                             Dim Bild_l2dData = picReader(.Bilddatei).GetPicture(.L2dCalculation.Picture)
-                                            Bild_l2dData.Save(VB_Version.TempPfad & "\" & .GUID & ".l2dRoomDefinition.Png", Drawing.Imaging.ImageFormat.Png)
+                                            Bild_l2dData.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".l2dRoomDefinition.Png"), Drawing.Imaging.ImageFormat.Png)
                                             .L2dCalculation.Picture = .GUID & ".l2dRoomDefinition.Png"
                                         End If
                                         If .L2dCalculation.l2dMatrix.L2dMatrixHeader.Picture <> "" Then
                                             Dim Bild_l2dMatrixHeader = picReader(.Bilddatei).GetPicture(.L2dCalculation.l2dMatrix.L2dMatrixHeader.Picture)
-                                            Bild_l2dMatrixHeader.Save(VB_Version.TempPfad & "\" & .GUID & ".L2dMatrixHeader.Png", Drawing.Imaging.ImageFormat.Png)
+                                            Bild_l2dMatrixHeader.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".L2dMatrixHeader.Png"), Drawing.Imaging.ImageFormat.Png)
                                             .L2dCalculation.l2dMatrix.L2dMatrixHeader.Picture = .GUID & ".L2dMatrixHeader.Png"
                                         End If
                                         For Each_ObO = 0 To 10
                                             With VB_Waermebruecke(Bbr).L2dCalculation.l2dMatrix.L2dMatrixLineList(Each_ObO)
                                                 If .Picture <> "" Then
                                                     Dim Bild_l2dMatrixLine = picReader(VB_Waermebruecke(Bbr).Bilddatei).GetPicture(.Picture)
-                                                    Bild_l2dMatrixLine.Save(VB_Version.TempPfad & "\" & .GUID & "." & Each_ObO & ".l2dMatrixLine.Png", Drawing.Imaging.ImageFormat.Png)
+                                                    Bild_l2dMatrixLine.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & "." & Each_ObO & ".l2dMatrixLine.Png"), Drawing.Imaging.ImageFormat.Png)
                                                     .Picture = .GUID & "." & Each_ObO & ".l2dMatrixLine.Png"
                                                 End If
                                             End With
@@ -308,12 +308,12 @@ Partial Public Class Form_Waermebruecke_einlesen
                                         Dim Bild_Waermeflussvektoren = picReader(.Bilddatei).GetPicture(.SystemPictures.PictureHeatFlow)
                                         Dim Bild_Isothermen = picReader(.Bilddatei).GetPicture(.SystemPictures.PictureIsotherm)
                                         Dim Bild_TemTable = picReader(.Bilddatei).GetPicture(.SystemPictures.PictureTemTable)
-                                        Bild_Waermedurchgang.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureBoundary.Png", Drawing.Imaging.ImageFormat.Png)
-                                        Bild_Temperaturverteilung.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureGradient.Png", Drawing.Imaging.ImageFormat.Png)
-                                        Bild_Schraffierung.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureHatched.Png", Drawing.Imaging.ImageFormat.Png)
-                                        Bild_Waermeflussvektoren.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureHeatFlow.Png", Drawing.Imaging.ImageFormat.Png)
-                                        Bild_Isothermen.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureIsotherm.Png", Drawing.Imaging.ImageFormat.Png)
-                                        Bild_TemTable.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureTemTable.Png", Drawing.Imaging.ImageFormat.Png)
+                                        Bild_Waermedurchgang.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureBoundary.Png"), Drawing.Imaging.ImageFormat.Png)
+                                        Bild_Temperaturverteilung.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureGradient.Png"), Drawing.Imaging.ImageFormat.Png)
+                                        Bild_Schraffierung.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureHatched.Png"), Drawing.Imaging.ImageFormat.Png)
+                                        Bild_Waermeflussvektoren.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureHeatFlow.Png"), Drawing.Imaging.ImageFormat.Png)
+                                        Bild_Isothermen.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureIsotherm.Png"), Drawing.Imaging.ImageFormat.Png)
+                                        Bild_TemTable.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureTemTable.Png"), Drawing.Imaging.ImageFormat.Png)
                                         .SystemPictures.PictureBoundary = .GUID & ".PictureBoundary.Png"
                                         .SystemPictures.PictureGradient = .GUID & ".PictureGradient.Png"
                                         .SystemPictures.PictureHatched = .GUID & ".PictureHatched.Png"
@@ -324,26 +324,26 @@ Partial Public Class Form_Waermebruecke_einlesen
                                             With VB_Waermebruecke(Bbr).InputDataAreaList(Each_ObO)
                                                 If .PictureMaterial <> "" Then
                                                     Dim Bild_Material = picReader(VB_Waermebruecke(Bbr).Bilddatei).GetPicture(.PictureMaterial)
-                                                    Bild_Material.Save(VB_Version.TempPfad & "\" & .GUID & "." & Each_ObO & ".PictureMaterial.Png", Drawing.Imaging.ImageFormat.Png)
+                                                    Bild_Material.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & "." & Each_ObO & ".PictureMaterial.Png"), Drawing.Imaging.ImageFormat.Png)
                                                     .PictureMaterial = .GUID & "." & Each_ObO & ".PictureMaterial.Png"
                                                 End If
                                             End With
                                         Next
                                         If .L2dCalculation.Picture <> "" Then
                                             Dim Bild_l2dData = picReader(.Bilddatei).GetPicture(.L2dCalculation.Picture)
-                                            Bild_l2dData.Save(VB_Version.TempPfad & "\" & .GUID & ".l2dRoomDefinition.Png", Drawing.Imaging.ImageFormat.Png)
+                                            Bild_l2dData.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".l2dRoomDefinition.Png"), Drawing.Imaging.ImageFormat.Png)
                                             .L2dCalculation.Picture = .GUID & ".l2dRoomDefinition.Png"
                                         End If
                                         If .L2dCalculation.l2dMatrix.L2dMatrixHeader.Picture <> "" Then
                                             Dim Bild_l2dMatrixHeader = picReader(.Bilddatei).GetPicture(.L2dCalculation.l2dMatrix.L2dMatrixHeader.Picture)
-                                            Bild_l2dMatrixHeader.Save(VB_Version.TempPfad & "\" & .GUID & ".L2dMatrixHeader.Png", Drawing.Imaging.ImageFormat.Png)
+                                            Bild_l2dMatrixHeader.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".L2dMatrixHeader.Png"), Drawing.Imaging.ImageFormat.Png)
                                             .L2dCalculation.l2dMatrix.L2dMatrixHeader.Picture = .GUID & ".L2dMatrixHeader.Png"
                                         End If
                                         For Each_ObO = 0 To 10
                                             With VB_Waermebruecke(Bbr).L2dCalculation.l2dMatrix.L2dMatrixLineList(Each_ObO)
                                                 If .Picture <> "" Then
                                                     Dim Bild_l2dMatrixLine = picReader(VB_Waermebruecke(Bbr).Bilddatei).GetPicture(.Picture)
-                                                    Bild_l2dMatrixLine.Save(VB_Version.TempPfad & "\" & .GUID & "." & Each_ObO & ".l2dMatrixLine.Png", Drawing.Imaging.ImageFormat.Png)
+                                                    Bild_l2dMatrixLine.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & "." & Each_ObO & ".l2dMatrixLine.Png"), Drawing.Imaging.ImageFormat.Png)
                                                     .Picture = .GUID & "." & Each_ObO & ".l2dMatrixLine.Png"
                                                 End If
                                             End With

@@ -57,6 +57,24 @@ Module Modul_Start
         VB_Version.Scale_Print = Datei_INI.ReadInteger("Daten", "Scale-Print", 10)
         VB_Version.Lizenzname = Datei_INI.ReadString("Daten", "Lizenzname", "")
         VB_Version.Lizenznummer = Datei_INI.ReadString("Daten", "Lizenznummer", "")
+        ' Company data and folders as the company-data form writes them (an empty first name opens that form).
+        With VB_Allgemein.Firmendaten
+            .Name_1 = Datei_INI.ReadString("Firmendaten", "Name_1", "")
+            .Name_2 = Datei_INI.ReadString("Firmendaten", "Name_2", "")
+            .Strasse = Datei_INI.ReadString("Firmendaten", "Strasse", "")
+            .PLZ = Datei_INI.ReadString("Firmendaten", "PLZ", "")
+            .Ort = Datei_INI.ReadString("Firmendaten", "Ort", "")
+            .Telefon = Datei_INI.ReadString("Firmendaten", "Telefon", "")
+            .Fax = Datei_INI.ReadString("Firmendaten", "Fax", "")
+            .Email = Datei_INI.ReadString("Firmendaten", "Email", "")
+            .Buerozeile = Datei_INI.ReadString("Firmendaten", "Buerozeile", "")
+            .dena = Datei_INI.ReadString("Firmendaten", "dena", "")
+            .Bafa = Datei_INI.ReadString("Firmendaten", "Bafa", "")
+        End With
+        VB_Version.Verzeichnisse.Projekt_Laden = Datei_INI.ReadString("Verzeichnisse", "Projekt_Laden", "")
+        VB_Version.Verzeichnisse.Projekt_Speichern = Datei_INI.ReadString("Verzeichnisse", "Projekt_Speichern", "")
+        VB_Version.TempPfad = Datei_INI.ReadString("Verzeichnisse", "Projekt_Temp", VB_Version.TempPfad)
+        Directory.CreateDirectory(VB_Version.TempPfad)
     End Sub
 
     ''' <summary>

@@ -33,8 +33,8 @@ namespace C1.Zip
         public int Count { get { return Read().Count; } }
         public IEnumerator GetEnumerator() { return Read().GetEnumerator(); }
 
-        /// <summary>Adds a file under its file name.</summary>
-        public void Add(string fileName) { Add(fileName, Path.GetFileName(fileName)); }
+        /// <summary>Adds a file under its file name (the part after the last '\' or '/', as on Windows).</summary>
+        public void Add(string fileName) { Add(fileName, Path.GetFileName(fileName.Replace('\\', '/'))); }
 
         public void Add(string fileName, string entryName)
         {
