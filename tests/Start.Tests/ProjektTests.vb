@@ -3,9 +3,6 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
 
-' The tests share the program's module variables and the environment: one at a time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ' The project jobs (save and load, length formulas, picture archive, list of bridges) through the program's own
 ' code. Modules, variables and structures are Friend: they are reached by name.
 Public Class ProjektTests
