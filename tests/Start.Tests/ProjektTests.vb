@@ -147,6 +147,24 @@ Public Class ProjektTests
     End Sub
 
     <Fact>
+    Public Sub Beispielprojekt_mit_zwei_Bruecken_wird_geladen_und_berechnet()
+        Temp_Ordner()
+        Dim Datei As String = Path.Combine(AppContext.BaseDirectory, "Daten", "Beispiel.wbp")
+        Assert.Equal(0, Meldungen(Sub()
+                                      Rufe("Modul_Speichern_Laden", "Daten_Laden", Datei)
+                                      Rufe("Modul_Speichern_Laden", "Bilder_Laden", Datei & ".zip")
+                                      Rufe("Modul_Berechnen", "Alles_Berechnen")
+                                  End Sub))
+        Assert.Equal("Wand - Bodenplatte", Wert("VB_Waermebruecke", 1, "Bezeichnung"))
+        Assert.Equal("Fensterlaibung", Wert("VB_Waermebruecke", 2, "Bezeichnung"))
+        Assert.Equal("", Wert("VB_Waermebruecke", 3, "GUID"))
+        Assert.Equal(25.0F, CSng(Wert("VB_Waermebruecke", 1, "Laenge")))
+        Assert.Equal(14.0F, CSng(Wert("VB_Waermebruecke", 2, "Laenge")))
+        Assert.True(File.Exists(CStr(Lies(Variable("VB_Version").GetValue(Nothing), "TempPfad")) & "\" & Wert("VB_Waermebruecke", 2, "SystemPictures.PictureIsotherm")))
+        Directory.Delete(Ordner, True)
+    End Sub
+
+    <Fact>
     Public Sub PictureReader_liest_ein_Archiv_mit_zwei_Bildern()
         Temp_Ordner()
         Dim Archiv As String = Path.Combine(AppContext.BaseDirectory, "Daten", "Beispiel.C1WBpic")
