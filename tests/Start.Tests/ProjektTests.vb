@@ -165,6 +165,39 @@ Public Class ProjektTests
     End Sub
 
     <Fact>
+    Public Sub Menue_Testlizenz_prueft_die_Lizenz_erneut_und_bleibt_Demo()
+        Temp_Ordner()
+        Dim Geklickt As Boolean = False
+        Dim Uhr As New Timer() With {.Interval = 200}
+        ' In the trial-licence dialog a code is typed and saved (once); the refusing check's message box is closed.
+        AddHandler Uhr.Tick, Sub()
+                                 For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                     If TypeOf F Is Start.Form_Allgemeines_Testlizenz Then
+                                         If Geklickt Then Continue For
+                                         Geklickt = True
+                                         F.Controls.Find("Text_Lizenzcode", True)(0).Text = "ABC-123"
+                                         Dim Speichern = CType(F.Controls.Find("Button_OK", True)(0), Button)
+                                         F.BeginInvoke(New Action(AddressOf Speichern.PerformClick))
+                                     ElseIf F.Modal Then
+                                         F.Close()
+                                     End If
+                                 Next
+                             End Sub
+        Using Zentrale As New Start.Form_Zentrale()
+            Uhr.Start()
+            Dim Klick As New Infragistics.Win.UltraWinToolbars.ToolClickEventArgs(New Infragistics.Win.UltraWinToolbars.ButtonTool("Menue_Testlizenz"), Nothing)
+            Zentrale.GetType().GetMethod("UltraToolbarsManager1_ToolClick", Alle).Invoke(Zentrale, {Zentrale, Klick})
+            Uhr.Stop()
+        End Using
+        Assert.True(Geklickt)
+        Dim INI As String() = File.ReadAllLines(Path.Combine(Ordner, "Start", "Start.ini"))
+        Assert.Contains("Testlizenz=ABC-123", INI)
+        Assert.Contains("Lizenzname=Demoversion", INI)
+        Assert.True(CBool(Lies(Variable("VB_Version").GetValue(Nothing), "Demo")))
+        Directory.Delete(Ordner, True)
+    End Sub
+
+    <Fact>
     Public Sub PictureReader_liest_ein_Archiv_mit_zwei_Bildern()
         Temp_Ordner()
         Dim Archiv As String = Path.Combine(AppContext.BaseDirectory, "Daten", "Beispiel.C1WBpic")
