@@ -12,7 +12,6 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.PlugIn;
 using Brivelin.CyCore.Settings;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.Gdi;
 using Brivelin.PrilaZo.Win32;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinTabbedMdi;

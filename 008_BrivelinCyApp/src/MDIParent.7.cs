@@ -1,19 +1,14 @@
 using System;
 using System.Windows.Forms;
-using Brivelin.CyApp.Proxy;
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Security;
 using Brivelin.PrilaZo.Serialization;
 using Brivelin.PrilaZo.Win32;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinToolbars;
-using Brivelin.PrilaZo.WebService;
 using Brivelin.PrilaZo.Configuration;
 
 using Brivelin.MeltaBex;
 using System.Drawing;
-using Brivelin.MeltaBex.CyPresentation;
-using Brivelin.Widget;
 using System.Collections.Generic;
 using Brivelin.CyCore.PlugIn;
 using Brivelin.CyCore;
@@ -22,7 +17,6 @@ using System.Text;
 using System.Threading;
 using System.Diagnostics;
 using System.Runtime.InteropServices;
-using Brivelin.CyCore.Business.DataSet.Serialization;
 using A;
 
 
