@@ -600,7 +600,7 @@ namespace Brivelin.CyApp
 			{
 				#region Get MRU List
 				// clear them all first
-				ListTool lt = MainToolbarsManager.Tools["MRU_ListTools"] as ListTool;
+				ListTool lt = MainToolbarsManager.Tools[A.MR.L(6102)] as ListTool;
 				if( lt != null && lt.ListToolItems != null )
 				{
 					lt.ListToolItems.Clear();

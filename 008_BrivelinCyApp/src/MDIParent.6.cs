@@ -6,6 +6,7 @@ using Infragistics.Win.UltraWinToolbars;
 using Infragistics.Win.UltraWinEditors; 
 using Infragistics.Win.UltraWinStatusBar;
 using Infragistics.Win.UltraWinTabbedMdi;
+using CyUtil = Brivelin.PrilaZo;
 
 namespace Brivelin.CyApp
 {

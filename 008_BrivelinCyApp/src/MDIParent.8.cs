@@ -561,7 +561,7 @@ namespace Brivelin.CyApp
 
             SystemConfig.Initialize(this);
             Application.InitializeCoreTools();
-            InitializeTabbedMdi(true);
+            InitializeTabbedMdi();
 
             //plugin code
             Application.InitializePlugIns();

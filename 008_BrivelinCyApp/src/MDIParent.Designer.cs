@@ -1,0 +1,415 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Drawing;
+using System.Threading;
+using System.Windows.Forms;
+using Infragistics.Win;
+using Infragistics.Win.Misc;
+using Infragistics.Win.UltraWinDock;
+using Infragistics.Win.UltraWinStatusBar;
+using Infragistics.Win.UltraWinTabbedMdi;
+using Infragistics.Win.UltraWinToolbars;
+using Brivelin.CyCore.PlugIn;
+using Brivelin.CyCatalog;
+using Brivelin.PrilaZo.IO;
+
+namespace Brivelin.CyApp
+{
+	/// <summary>
+	/// The main window's components: the toolbars manager with the menu bar, the toolbars and the
+	/// tools the click dispatch (ExecuteToolCommand) compares, the dock manager with the catalog
+	/// pane, the tabbed MDI manager, the status bar and the undo and redo lists.
+	/// </summary>
+	public partial class MDIParent
+	{
+		#region Toolbar and tool keys
+
+		// The constructor's lookups. The main, graphic and 3D toolbars meet ToolbarRemoveTool's and
+		// ToolbarEnableTool's lookups through the same table (Str.Res); the rest stand in with
+		// each member's own name.
+		private static readonly string cTOOLBARNAME_MAIN = Str.Res(8094);
+		private static readonly string cTOOLBARNAME_GRAPHIC = Str.Res(8111);
+		private static readonly string cTOOLBARNAME_3D = Str.Res(8124);
+		private const string cTOOLBARNAME_MENU = "cTOOLBARNAME_MENU";
+		private const string cTOOLBARNAME_WIZARD = "cTOOLBARNAME_WIZARD";
+		private const string cTOOLBARNAME_VIEW_CONTROL = "cTOOLBARNAME_VIEW_CONTROL";
+		private const string cTOOLBARNAME_APP_VIEW_CONTROL = "cTOOLBARNAME_APP_VIEW_CONTROL";
+		private const string cTOOLBARNAME_PROPERTY = "cTOOLBARNAME_PROPERTY";
+		private const string cTOOLBARNAME_RULE_MARKER = "cTOOLBARNAME_RULE_MARKER";
+		private const string cTOOLBARNAME_INSIDE_FITTING = "cTOOLBARNAME_INSIDE_FITTING";
+		private const string cTOOLBARNAME_SCHEMA_OPERATION = "cTOOLBARNAME_SCHEMA_OPERATION";
+		private const string cTOOLBARNAME_DIMENSION = "cTOOLBARNAME_DIMENSION";
+		private const string cTOOLBARNAME_PLUGIN_MENUS = "cTOOLBARNAME_PLUGIN_MENUS";
+		private const string cTOOLNAME_SNAP_OBJECT = "cTOOLNAME_SNAP_OBJECT";
+		private const string cTOOLNAME_SNAP_POPUP_MENU = "cTOOLNAME_SNAP_POPUP_MENU";
+		private const string cTOOLNAME_PROP_COMBOBOX = "cTOOLNAME_PROP_COMBOBOX";
+		private const string cTOOLNAME_SCHEMA_OPERATION_POPUP_MENU = "cTOOLNAME_SCHEMA_OPERATION_POPUP_MENU";
+		private const string cTOOLNAME_FOIL_MENU = "cTOOLNAME_FOIL_MENU";
+		private const string cTOOLNAME_SINGLE_VIEW = "cTOOLNAME_SINGLE_VIEW";
+
+		// The keys UpdateUI keeps usable without a document: the tools ExecuteToolCommand
+		// compares, through the same table.
+		private static readonly string cidFile_New = A.MR.L(6048);
+		private static readonly string cidFile_Open = A.MR.L(6039);
+		private static readonly string cidFile_Exit = A.MR.L(6074);
+		private static readonly string cidFile_RecentFiles = A.MR.L(6102);
+		private static readonly string cidTools_Options = A.MR.L(6119);
+		private static readonly string cidHelp_Content = A.MR.L(6142);
+		private static readonly string cidHelp_Tips = A.MR.L(6165);
+		private static readonly string cidHelp_About = A.MR.L(6201);
+		private static readonly string cidView_Toolbars = A.MR.L(6083);
+		private static readonly string cidTools_Reports = A.MR.L(9623);
+		private static readonly string cidTools1_Catalog = A.MR.L(6239);
+		// stand-in: keys no branch compares (each member its own name).
+		private const string cidFile_NewFiles = "cidFile_NewFiles";
+		private const string cidFile_Open_Mb = "cidFile_Open_Mb";
+		private const string cidTools_TraceView = "cidTools_TraceView";
+		private const string cidCatalog = "cidCatalog";
+		private const string cidGui = "cidGui";
+
+		#endregion Toolbar and tool keys
+
+		#region Fields the other parts name
+
+		// Toolbars
+		private UltraToolbar bt;	// menu bar
+		private UltraToolbar bu;	// view control: grid, snap, line width, guides
+		private UltraToolbar bv;	// window
+		private UltraToolbar bw;	// 3D view
+		private UltraToolbar bx;	// tools of the selected category
+		private UltraToolbar bz;	// main: new, open, save, print, edit, zoom and the sub-tools
+		private UltraToolbar ca;	// categories
+		private UltraToolbar cb;	// graphic tools (modification tools)
+		private UltraToolbar cc;	// plug-in menus
+		private StateButtonTool cd;	// single view
+		private PopupMenuTool ce;	// category chooser
+		private PopupMenuTool cf;	// foils
+		private ComboBoxTool ck;	// saved viewpoints
+
+		// State
+		private readonly ArrayList am = new ArrayList();		// sub-tools shown for the active tool
+		private readonly ArrayList an = new ArrayList();		// plug-in main tools shown
+		private readonly ArrayList ao = new ArrayList();		// temporary how buttons (ButtonDescriptor)
+		private readonly Hashtable ap = new Hashtable();		// view form props while tabbed
+		private readonly Hashtable aq = new Hashtable();		// categories by id
+		private readonly ArrayList ar = new ArrayList();		// custom views
+		private readonly ArrayList be = new ArrayList();		// plug-in menus (MenuBarData)
+		private readonly List<KeyValuePair<string, ToolsData>> bf = new List<KeyValuePair<string, ToolsData>>();
+		private bool bd;		// view option state (tool 9462)
+		private bool bg;		// loading
+		private bool bi;		// first layout done
+		private string bj = string.Empty;	// last guide or measure family
+
+		// The readable fields of MDIParent.cs under the names the other parts use.
+		private UltraStatusBar bo { get { return mStatusBar; } }
+		private UltraStatusPanel cg { get { return mInfoPanel; } set { mInfoPanel = value; } }
+		private UltraStatusPanel ch { get { return mNorthPanel; } set { mNorthPanel = value; } }
+		private UltraStatusPanel ci { get { return mEastPanel; } set { mEastPanel = value; } }
+		private UltraStatusPanel cj { get { return mHeightPanel; } set { mHeightPanel = value; } }
+		private UltraTabbedMdiManager cm { get { return mTabbedMdiManager; } }
+		private UltraDockManager cn { get { return mDockManager; } }
+		private Catalog cw { get { return mCatalog; } }
+		private DockableControlPane bm { get { return mDockableControlPane; } set { mDockableControlPane = value; } }
+		private CyDocMan.Forms.DrawManager bl { get { return mDrawManager; } set { mDrawManager = value; } }
+		private ListBox cy { get { return mListBox1; } }
+		private TextBox cz { get { return mTextBox1; } }
+		private ListBox dc { get { return mListBox2; } }
+		private TextBox dd { get { return mTextBox2; } }
+		private ManagedPipe ba { get { return mAEIManagedPipe; } set { mAEIManagedPipe = value; } }
+		private Thread bb { get { return mManagedPipeThread; } set { mManagedPipeThread = value; } }
+		private string bc { get { return mEditedDocumentAuxFilename; } set { mEditedDocumentAuxFilename = value; } }
+
+		#endregion Fields the other parts name
+
+		#region Windows Form Designer generated code
+
+		private void InitializeComponent()
+		{
+			this.components = new Container();
+			this.MainToolbarsManager = new UltraToolbarsManager(this.components);
+			this.mDockManager = new UltraDockManager(this.components);
+			this.mTabbedMdiManager = new UltraTabbedMdiManager(this.components);
+			this.mStatusBar = new UltraStatusBar();
+			this.mToolImageList = new ImageList(this.components);
+			this.mCatalogImageList = new ImageList(this.components);
+			this.mCatalog = new Catalog();
+			this.mListBox1 = new ListBox();
+			this.mTextBox1 = new TextBox();
+			this.mGroupBox1 = new UltraGroupBox();
+			this.mListBox2 = new ListBox();
+			this.mTextBox2 = new TextBox();
+			this.mGroupBox2 = new UltraGroupBox();
+			((ISupportInitialize)this.MainToolbarsManager).BeginInit();
+			((ISupportInitialize)this.mDockManager).BeginInit();
+			((ISupportInitialize)this.mTabbedMdiManager).BeginInit();
+			this.SuspendLayout();
+
+			// image lists (the pictures are not in the sources: blank placeholders)
+			this.mToolImageList.ColorDepth = ColorDepth.Depth32Bit;
+			this.mToolImageList.ImageSize = new Size(16, 16);
+			this.mCatalogImageList.ColorDepth = ColorDepth.Depth32Bit;
+			this.mCatalogImageList.ImageSize = new Size(16, 16);
+
+			// undo and redo lists, shown in the drop-downs of the undo and redo tools
+			InitializeUndoRedoList(this.mGroupBox1, this.mListBox1, this.mTextBox1);
+			InitializeUndoRedoList(this.mGroupBox2, this.mListBox2, this.mTextBox2);
+			this.mListBox1.MouseDown += new MouseEventHandler(this.OnMouseDown);
+			this.mListBox1.MouseMove += new MouseEventHandler(this.OnMouseMove);
+			this.mListBox2.MouseUp += new MouseEventHandler(this.WaveWindowList_MouseUp);
+			this.mListBox2.MouseMove += new MouseEventHandler(this.WaveWindowList_MouseMove);
+
+			// toolbars manager
+			this.MainToolbarsManager.DockWithinContainer = this;
+			this.MainToolbarsManager.ImageListSmall = this.mToolImageList;
+			this.MainToolbarsManager.ShowFullMenusDelay = 500;
+
+			this.bt = NewToolbar(cTOOLBARNAME_MENU, 0);
+			this.bt.IsMainMenuBar = true;
+			this.bz = NewToolbar(cTOOLBARNAME_MAIN, 1);
+			this.bu = NewToolbar(cTOOLBARNAME_VIEW_CONTROL, 1);
+			this.bw = NewToolbar(cTOOLBARNAME_3D, 1);
+			this.bv = NewToolbar(cTOOLBARNAME_APP_VIEW_CONTROL, 2);
+			this.ca = NewToolbar(A.MR.L(9105), 2);
+			this.bx = NewToolbar(A.MR.L(9061), 2);
+			this.cb = NewToolbar(cTOOLBARNAME_GRAPHIC, 3);
+			this.cc = NewToolbar(cTOOLBARNAME_PLUGIN_MENUS, 3);
+
+			// File
+			PopupMenuTool file = Popup(9215, this.bt);
+			Add(file, Button(6048), Button(6039), Button(9242), Button(9262), Button(9251), Button(9275));
+			Add(file, Button(9290));
+			PopupMenuTool print = Popup(7732, null);
+			Add(print, Button(9352), Button(9363));
+			Add(file, print);
+			ListTool recent = new ListTool(A.MR.L(6102));
+			recent.SharedProps.Caption = ResourceHelper.GetString(A.MR.L(6102));
+			recent.MaxItemsToDisplay = 10;
+			this.MainToolbarsManager.Tools.Add(recent);
+			Add(file, recent, Button(6055), Button(6074));
+
+			// Edit
+			PopupMenuTool edit = Popup(9327, this.bt);
+			Add(edit, Button(6278), Button(6287), Button(9405), Button(9412), Button(9421), Button(9432));
+			PopupMenuTool modify = Popup(7643, null);
+			Add(modify, Button(6705), Button(6732), Button(6769), Button(6818), Button(6877), Button(6918),
+				Button(6969), Button(7010), Button(7061), Button(7102), Button(7421), Button(7436));
+			PopupMenuTool order = Popup(7879, null);
+			Add(order, Button(7153), Button(7190), Button(7227), Button(7262), Button(7388));
+			Add(edit, modify, order, Button(7301), Button(7326), Button(7355));
+
+			// View
+			PopupMenuTool viewMenu = Popup(9388, this.bt);
+			PopupMenuTool zoom = Popup(9445, null);
+			Add(zoom, Button(9496), Button(9513), Button(9526), Button(9541), Button(9556));
+			Add(viewMenu, zoom, State(6083, true), State(9462, false), Button(9706), Button(9725), Button(9835),
+				Button(10044), Button(12005));
+
+			// Draw aids: measuring, guides, measures, sections, texts
+			PopupMenuTool aids = Popup(9479, this.bt);
+			PopupMenuTool guides = Popup(10148, null);
+			Add(guides, State(10161, true), State(10180, false), State(10353, false), State(10399, false),
+				State(10608, false), State(10732, false));
+			PopupMenuTool measures = Popup(11037, null);
+			Add(measures, State(11060, true), State(11095, false), State(11128, false), State(11165, false),
+				State(11202, false));
+			PopupMenuTool texts = Popup(8782, null);
+			Add(texts, State(11689, true), State(11723, false));
+			Add(aids, Button(10057), guides, measures, Button(9744), texts);
+
+			// Extras: settings, visual settings, hatches, user configuration, language
+			PopupMenuTool extras = Popup(9604, this.bt);
+			PopupMenuTool cultures = new PopupMenuTool("PopupCultures");
+			cultures.SharedProps.Caption = ResourceHelper.GetString("PopupCultures");
+			this.MainToolbarsManager.Tools.Add(cultures);
+			Add(extras, Button(6119), Button(9579), Button(9623), Button(6239), Button(9654), cultures);
+
+			// 3D view: display modes, projection, lights, backgrounds, viewpoints, rendering
+			PopupMenuTool display = Popup(5587, null);
+			Add(display, State(5610, false), State(5627, false), State(5652, false), State(5685, false),
+				State(5702, true));
+			PopupMenuTool background = Popup(5779, null);
+			Add(background, State(5808, false), State(5827, false), State(5852, true), State(5867, false),
+				State(5890, false), State(5917, false));
+			this.ck = new ComboBoxTool(Util.CAMERA_VIEW_ID);
+			this.ck.SharedProps.Caption = ResourceHelper.GetString(Util.CAMERA_VIEW_ID);
+			this.ck.SharedProps.ToolTipText = ResourceHelper.GetString(Util.CAMERA_VIEW_ID);
+			this.ck.ValueList = new ValueList();
+			this.MainToolbarsManager.Tools.Add(this.ck);
+			Add(this.bw, display, State(5731, false), State(5750, true), background, this.ck, Button(11783),
+				Button(11883), Button(11812), Button(11829), Button(11860), Button(11920), Button(11951), Button(11980));
+
+			// Window
+			PopupMenuTool window = Popup(9804, this.bt);
+			Add(window, State(6020, false), Button(9878), Button(9921), Button(9954), Button(10001));
+			Add(this.bv, State(6020, false), Button(9921), Button(9954), Button(10001));
+
+			// Help
+			PopupMenuTool help = Popup(6296, this.bt);
+			Add(help, Button(6142), Button(6165), Button(6184), Button(6201));
+
+			// main toolbar and the sub-tools it shows for the active tool (hidden until then)
+			PopupControlContainerTool undo = new PopupControlContainerTool(Util.LocalSVRM(Util.UNDO_BUTTON_ID));
+			undo.SharedProps.Caption = ResourceHelper.GetString(Util.UNDO_BUTTON_ID);
+			undo.Control = this.mGroupBox1;
+			this.MainToolbarsManager.Tools.Add(undo);
+			PopupControlContainerTool redo = new PopupControlContainerTool(A.MR.L(8508));
+			redo.SharedProps.Caption = ResourceHelper.GetString(A.MR.L(8508));
+			redo.Control = this.mGroupBox2;
+			this.MainToolbarsManager.Tools.Add(redo);
+			Add(this.bz, Button(6048), Button(6039), Button(9242), Button(9352), Button(6278), undo, Button(6287), redo,
+				Button(9405), Button(9412), Button(9421), Button(9432), Button(9496), Button(9513), Button(9526),
+				Button(9541), Button(9556), Button(6201));
+			int[] subTools = { 7451, 9773, 10076, 10111, 10201, 10220, 10239, 10258, 10277, 10296, 10315, 10334,
+				10372, 10422, 10453, 10484, 10515, 10546, 10577, 10633, 10666, 10699, 10755, 10778, 10801, 10824,
+				10847, 10870, 10893, 10916, 10939, 10962, 10987, 11012, 11245, 11288, 11331, 11374, 11415, 11456,
+				11497, 11542, 11587, 11638, 11706, 11750 };
+			foreach (int id in subTools)
+			{
+				StateButtonTool subTool = State(id, false);
+				this.bz.Tools.AddTool(subTool.Key);
+				this.bz.Tools[subTool.Key].InstanceProps.Visible = DefaultableBoolean.False;
+			}
+
+			// view control
+			Add(this.bu, State(5954, false), State(5963, false), State(5972, false), State(5999, false));
+
+			// categories, their chooser, the single-view tool and the foils
+			this.ce = new PopupMenuTool(Util.LocalSVRM(Util.CATEGORY_ID));
+			this.ce.SharedProps.Caption = ResourceHelper.GetString(Util.CATEGORY_ID);
+			this.MainToolbarsManager.Tools.Add(this.ce);
+			this.cd = new StateButtonTool(cTOOLNAME_SINGLE_VIEW);
+			this.cd.SharedProps.Caption = ResourceHelper.GetString(cTOOLNAME_SINGLE_VIEW);
+			this.MainToolbarsManager.Tools.Add(this.cd);
+			this.cf = new PopupMenuTool(cTOOLNAME_FOIL_MENU);
+			this.cf.SharedProps.Caption = ResourceHelper.GetString(cTOOLNAME_FOIL_MENU);
+			this.MainToolbarsManager.Tools.Add(this.cf);
+			Add(this.ca, this.ce, this.cf);
+
+			this.MainToolbarsManager.ToolClick += new ToolClickEventHandler(this.OnToolbarToolClick);
+			this.MainToolbarsManager.BeforeToolbarListDropdown += new BeforeToolbarListDropdownEventHandler(this.OnBeforeToolbarListDropdown);
+			this.MainToolbarsManager.ToolValueChanged += new ToolEventHandler(this.OnToolbarListValueChanged);
+			this.MainToolbarsManager.AfterToolCloseup += new ToolDropdownEventHandler(this.OnToolbarClosup);
+
+			// dock manager with the catalog pane on the left
+			this.mDockManager.DefaultPaneSettings.AllowClose = DefaultableBoolean.False;
+			this.mDockManager.HostControl = this;
+			this.mCatalog.Dock = DockStyle.Fill;
+			this.mDockableControlPane = new DockableControlPane(this.mCatalog);
+			this.mDockableControlPane.Text = ResourceHelper.GetString(A.MR.L(12929));
+			DockAreaPane catalogArea = new DockAreaPane(DockedLocation.DockedLeft);
+			catalogArea.Size = new Size(260, 600);
+			catalogArea.Panes.Add(this.mDockableControlPane);
+			this.mDockManager.DockAreas.Add(catalogArea);
+
+			// tabbed MDI (off until its tool is checked)
+			this.mTabbedMdiManager.MdiParent = this;
+			this.mTabbedMdiManager.Enabled = false;
+			this.mTabbedMdiManager.TabGroupActivated += new EventHandler(this.OnTabGroupActivate);
+
+			// status bar
+			this.mStatusBar.Dock = DockStyle.Bottom;
+			this.mStatusBar.Size = new Size(1000, 23);
+			CreateStatusPanels();
+
+			// form
+			this.AutoScaleMode = AutoScaleMode.Font;
+			this.ClientSize = new Size(1200, 850);
+			this.IsMdiContainer = true;
+			this.KeyPreview = true;
+			this.Name = "MDIParent";
+			this.StartPosition = FormStartPosition.WindowsDefaultBounds;
+			this.Controls.Add(this.mStatusBar);
+			this.Load += new EventHandler(this.HandleLoaded);
+			this.Layout += new LayoutEventHandler(this.MDIParent_Layout);
+			this.Closing += new CancelEventHandler(this.OnClosingMDIParent);
+			this.MdiChildActivate += new EventHandler(this.UpdateToolsVisibility);
+
+			((ISupportInitialize)this.MainToolbarsManager).EndInit();
+			((ISupportInitialize)this.mDockManager).EndInit();
+			((ISupportInitialize)this.mTabbedMdiManager).EndInit();
+			this.ResumeLayout(false);
+		}
+
+		#endregion Windows Form Designer generated code
+
+		#region Helpers of InitializeComponent
+
+		private UltraToolbar NewToolbar(string key, int row)
+		{
+			UltraToolbar toolbar = new UltraToolbar(key);
+			toolbar.Text = ResourceHelper.GetString(key);
+			toolbar.DockedPosition = DockedPosition.Top;
+			toolbar.DockedRow = row;
+			this.MainToolbarsManager.Toolbars.Add(toolbar);
+			return toolbar;
+		}
+
+		/// <summary>
+		/// A button whose key and caption come through the table ExecuteToolCommand compares with;
+		/// a tool already made for another menu or toolbar is shared.
+		/// </summary>
+		private ToolBase Button(int id)
+		{
+			string key = A.MR.L(id);
+			ToolBase tool = this.MainToolbarsManager.Tools[key];
+			if (tool == null)
+			{
+				tool = new ButtonTool(key);
+				tool.SharedProps.Caption = ResourceHelper.GetString(key);
+				this.MainToolbarsManager.Tools.Add(tool);
+			}
+			return tool;
+		}
+
+		private StateButtonTool State(int id, bool isChecked)
+		{
+			string key = A.MR.L(id);
+			StateButtonTool tool = this.MainToolbarsManager.Tools[key] as StateButtonTool;
+			if (tool == null)
+			{
+				tool = new StateButtonTool(key);
+				tool.SharedProps.Caption = ResourceHelper.GetString(key);
+				tool.Checked = isChecked;
+				this.MainToolbarsManager.Tools.Add(tool);
+			}
+			return tool;
+		}
+
+		private PopupMenuTool Popup(int id, UltraToolbar toolbar)
+		{
+			PopupMenuTool menu = new PopupMenuTool(A.MR.L(id));
+			menu.SharedProps.Caption = ResourceHelper.GetString(menu.Key);
+			this.MainToolbarsManager.Tools.Add(menu);
+			if (toolbar != null)
+				toolbar.Tools.AddTool(menu.Key);
+			return menu;
+		}
+
+		private static void Add(PopupMenuTool menu, params ToolBase[] tools)
+		{
+			foreach (ToolBase tool in tools)
+				menu.Tools.AddTool(tool.Key);
+		}
+
+		private static void Add(UltraToolbar toolbar, params ToolBase[] tools)
+		{
+			foreach (ToolBase tool in tools)
+				toolbar.Tools.AddTool(tool.Key);
+		}
+
+		private static void InitializeUndoRedoList(UltraGroupBox groupBox, ListBox list, TextBox label)
+		{
+			list.SelectionMode = SelectionMode.MultiSimple;
+			list.Dock = DockStyle.Fill;
+			label.ReadOnly = true;
+			label.Dock = DockStyle.Bottom;
+			groupBox.Size = new Size(220, 200);
+			groupBox.Controls.Add(list);
+			groupBox.Controls.Add(label);
+		}
+
+		#endregion Helpers of InitializeComponent
+	}
+}

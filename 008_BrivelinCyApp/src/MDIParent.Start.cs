@@ -1,0 +1,147 @@
+using System;
+using System.Collections;
+using System.Threading;
+using System.Windows.Forms;
+using Infragistics.Win.UltraWinToolbars;
+using Brivelin.PrilaZo;
+using ViewMap3D = Brivelin.CyCore.ViewMap3D;
+
+namespace Brivelin.CyApp
+{
+	/// <summary>
+	/// The start and close of the main window, its click dispatch, and the actions
+	/// ExecuteToolCommand calls.
+	/// </summary>
+	public partial class MDIParent
+	{
+		#region Start and close
+
+		/// <summary>
+		/// Registers the window with the core and the document loaders, writers and handlers
+		/// (MDIParent_startup).
+		/// </summary>
+		private void RegisterApplicationComponents()
+		{
+			MDIParent_startup();
+		}
+
+		/// <summary>
+		/// Runs once the toolbar fields are assigned: the toggles show the settings.
+		/// </summary>
+		private void setMenuRuntimeStates()
+		{
+			UpdateSettingsTools();
+		}
+
+		/// <summary>
+		/// Runs after construction, before the message loop: title, icon and background, saved
+		/// toolbars and recent files, the cultures menu, the catalog folders, the document viewer
+		/// and the pipe listener that opens files other programs hand over.
+		/// </summary>
+		internal void PostInitialize()
+		{
+			_InitDocumentFormUIFromStorage();
+			_LoadSettings();
+			_AddCulturesListToToolbarMenu();
+			InitializeCatalogDirectories();
+			RegisterDrawManagerToolbox();
+			_CreateMDIWinPipeListener();
+			this.FormClosed += new FormClosedEventHandler(this.OnClosedMDIParent);
+		}
+
+		private void OnClosedMDIParent(object sender, FormClosedEventArgs e)
+		{
+			WriteConfig();
+		}
+
+		/// <summary>
+		/// An exception the message loop did not handle: logged and shown, and the program goes on.
+		/// </summary>
+		private static void OnTrappedApplicationThreadException(object sender, ThreadExceptionEventArgs e)
+		{
+			Logging.Log(sender, e.Exception.Message + e.Exception.StackTrace, LoggingType.Error);
+			MessageBox.Show(Resources.Strings.strApplicationExceptionMsg + Environment.NewLine + e.Exception.Message,
+				Resources.Strings.strApplicationExceptionTitle, MessageBoxButtons.OK, MessageBoxIcon.Error);
+		}
+
+		#endregion Start and close
+
+		#region Click dispatch
+
+		private void OnToolbarToolClick(object sender, ToolClickEventArgs e)
+		{
+			if (e.Tool != null)
+				ey(e.Tool, MouseButtons.Left);
+		}
+
+		// The click chain's handlers that no file holds: they take no click, so it goes on.
+		private bool ez(ToolBase tool, MouseButtons button) { return false; }
+		private bool ex(ToolBase tool, MouseButtons button) { return false; }
+		private bool ew(ToolBase tool, MouseButtons button) { return false; }
+		private bool fa(ToolBase tool) { return false; }
+		private bool L(StateButtonTool tool) { return false; }
+		private bool M(ToolBase tool) { return false; }
+		private void L(ToolBase tool, MouseButtons button) { }
+		private void M(ToolBase tool, MouseButtons button) { }
+
+		/// <summary>
+		/// The last of the chain: plug-in and category tools, whose keys are Guids.
+		/// </summary>
+		private void ev(ToolBase tool, MouseButtons button)
+		{
+			button_ToolValueChanged(tool, button);
+		}
+
+		#endregion Click dispatch
+
+		#region Actions ExecuteToolCommand calls
+
+		private void ML() { NewDocument(); }
+		private void PL() { OpenDocument(); }
+		private void T(bool saveAsNew) { SaveDocument(saveAsNew); }
+		private void AL() { OnSaveAllDocuments(); }
+		private void TL() { OnCloseDocument(); }
+		private void HL() { OnNew2d(); }
+		private void QL() { OnNew3d(); }
+		private void UL() { OnNew3dFullscreen(); }
+		private void H(bool tabbed) { BeginTabMode(tabbed); }
+
+		// No file shows what these do: the click only shows and checks the sub-tool (F), or does
+		// nothing further (DL).
+		private void F() { }
+		private void DL() { }
+
+		#endregion Actions ExecuteToolCommand calls
+
+		#region The readable helpers under the names the other parts call
+
+		private void M() { UpdateSettingsTools(); }
+
+		private void L(ToolBase tool, bool keepHidden, bool enabled, bool visible, bool includeMenus, ArrayList excludedKeys)
+		{
+			SetToolState(tool, keepHidden, enabled, visible, includeMenus, excludedKeys);
+		}
+
+		private void L(ToolBase checkedTool, UltraToolbar toolbar, bool visibleOnly)
+		{
+			CheckToolInGroup(checkedTool, toolbar, visibleOnly);
+		}
+
+		private void ExecuteItemClick(ToolBase checkedTool, UltraToolbar toolbar, bool visibleOnly)
+		{
+			CheckToolInGroup(checkedTool, toolbar, visibleOnly);
+		}
+
+		private void MakeToolActiveAndVisible(ToolBase checkedTool, UltraToolbar toolbar, bool visibleOnly)
+		{
+			CheckToolInGroup(checkedTool, toolbar, visibleOnly);
+		}
+
+		private void SetCurrentViewToggles(bool enabled, ViewMap3D viewMap)
+		{
+			UpdateViewTools(enabled, viewMap);
+		}
+
+		#endregion The readable helpers under the names the other parts call
+	}
+}
