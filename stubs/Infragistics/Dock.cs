@@ -27,7 +27,7 @@ namespace Infragistics.Win.UltraWinDock
         public new void AddRange(IEnumerable<DockablePaneBase> panes) { base.AddRange(panes); }
     }
 
-    public class DockableControlPane : DockablePaneBase
+    public partial class DockableControlPane : DockablePaneBase
     {
         private bool closed;
         internal DockAreaPane Area;
@@ -66,7 +66,7 @@ namespace Infragistics.Win.UltraWinDock
         public DockableControlPane this[Control control] { get { return Find(p => p.Control == control); } }
     }
 
-    public class UltraDockManager : Component, ISupportInitialize
+    public partial class UltraDockManager : Component, ISupportInitialize
     {
         private bool visible = true, initializing;
         public UltraDockManager() { }

@@ -12,7 +12,7 @@ namespace Infragistics.Win.UltraWinStatusBar
     public class ProgressBarInfo { public int Value { get; set; } public int Minimum { get; set; } public int Maximum { get; set; } = 100; }
     public class KeyStateInfo { public string Key { get; set; } }
 
-    public class UltraStatusPanel
+    public partial class UltraStatusPanel
     {
         internal readonly ToolStripStatusLabel Label = new ToolStripStatusLabel { TextAlign = System.Drawing.ContentAlignment.MiddleLeft };
         public string Key { get; set; }
@@ -25,7 +25,7 @@ namespace Infragistics.Win.UltraWinStatusBar
         public KeyStateInfo KeyStateInfo { get; } = new KeyStateInfo();
     }
 
-    public class StatusPanelsCollection : List<UltraStatusPanel>
+    public partial class StatusPanelsCollection : List<UltraStatusPanel>
     {
         private readonly UltraStatusBar owner;
         internal StatusPanelsCollection(UltraStatusBar owner) { this.owner = owner; }

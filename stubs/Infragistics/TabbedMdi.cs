@@ -9,12 +9,12 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 {
     public enum ViewStyle { Default, Standard, Office2003, Office2007, VisualStudio2005, VisualStudio2008 }
 
-    public class TabGroupSettings { public TabCloseButtonLocation CloseButtonLocation { get; set; } }
-    public class TabSettings { public TabCloseButtonAlignment CloseButtonAlignment { get; set; } }
+    public partial class TabGroupSettings { public TabCloseButtonLocation CloseButtonLocation { get; set; } }
+    public partial class TabSettings { public TabCloseButtonAlignment CloseButtonAlignment { get; set; } }
 
     /// <summary>Shows each MDI child of the parent as a tab above the client area; picking a tab activates its child,
     /// which fills the client area.</summary>
-    public class UltraTabbedMdiManager : Component, ISupportInitialize
+    public partial class UltraTabbedMdiManager : Component, ISupportInitialize
     {
         private Form parent;
         private TabControl strip;

@@ -52,13 +52,13 @@ namespace Infragistics.Win.UltraWinToolbars
         public RibbonToolSize PreferredSizeOnRibbon { get; set; }
         public RibbonToolSize MaximumSizeOnRibbon { get; set; }
         public string Caption { get; set; }
-        public bool Visible { get; set; } = true;
+        public DefaultableBoolean Visible { get; set; }
         public int Width { get; set; }
     }
 
     /// <summary>A tool. Placings of a tool carry its key; their shared properties are those of the tool of that key
     /// in the manager's Tools.</summary>
-    public class ToolBase
+    public partial class ToolBase
     {
         private readonly SharedProps own = new SharedProps();
         internal UltraToolbarsManager Manager;
@@ -85,7 +85,7 @@ namespace Infragistics.Win.UltraWinToolbars
         public ButtonTool(string key) : base(key) { }
     }
 
-    public class StateButtonTool : ButtonTool
+    public partial class StateButtonTool : ButtonTool
     {
         public StateButtonTool(string key) : base(key) { }
     }
@@ -102,20 +102,20 @@ namespace Infragistics.Win.UltraWinToolbars
         public Control Control { get; set; }
     }
 
-    public class PopupMenuTool : ToolBase
+    public partial class PopupMenuTool : ToolBase
     {
         public PopupMenuTool(string key) : base(key) { Tools = new ToolsCollection(() => Manager); }
         public ToolsCollection Tools { get; }
     }
 
     /// <summary>Tools by index or key.</summary>
-    public class ToolsCollection : List<ToolBase>
+    public partial class ToolsCollection : ToolsCollectionBase
     {
         private readonly Func<UltraToolbarsManager> manager;
         public ToolsCollection(Func<UltraToolbarsManager> manager) { this.manager = manager; }
         public ToolBase this[string key] { get { return Find(t => t.Key == key); } }
-        public new void Add(ToolBase tool) { tool.Manager = tool.Manager ?? manager(); base.Add(tool); manager()?.RequestRefresh(); }
-        public void AddTool(string key) { var m = manager(); var root = m?.Tools[key]; if (root != null) Add(root); }
+        public new int Add(ToolBase tool) { tool.Manager = tool.Manager ?? manager(); base.Add(tool); manager()?.RequestRefresh(); return Count - 1; }
+        public ToolBase AddTool(string key) { var m = manager(); var root = m?.Tools[key]; if (root != null) Add(root); return root; }
         public new void AddRange(IEnumerable<ToolBase> tools) { foreach (var t in tools) Add(t); }
         public bool Exists(string key) { return this[key] != null; }
     }
@@ -206,7 +206,7 @@ namespace Infragistics.Win.UltraWinToolbars
     }
 
     /// <summary>A classic toolbar: its tools in a row, placed by docked row and column.</summary>
-    public class UltraToolbar
+    public partial class UltraToolbar : UltraToolbarBase
     {
         private bool visible = true;
         internal UltraToolbarsManager Manager;
@@ -217,7 +217,7 @@ namespace Infragistics.Win.UltraWinToolbars
         public int DockedRow { get; set; }
         public bool IsMainMenuBar { get; set; }
         public bool Visible { get { return visible; } set { visible = value; Manager?.RequestRefresh(); } }
-        public ToolsCollection Tools { get; }
+        public override ToolsCollection Tools { get; }
     }
 
     public class ToolbarsCollection : List<UltraToolbar>
@@ -242,7 +242,7 @@ namespace Infragistics.Win.UltraWinToolbars
     public delegate void ToolClickEventHandler(object sender, ToolClickEventArgs e);
 
     /// <summary>Holds the tools and the ribbon; the dock area of the top edge shows them.</summary>
-    public class UltraToolbarsManager : Component, ISupportInitialize
+    public partial class UltraToolbarsManager : Component, ISupportInitialize
     {
         private readonly List<UltraToolbarsDockArea> areas = new List<UltraToolbarsDockArea>();
         public UltraToolbarsManager() { Tools = new ToolsCollection(() => this); Ribbon = new Ribbon(this); Toolbars = new ToolbarsCollection { Manager = this }; }
@@ -272,11 +272,13 @@ namespace Infragistics.Win.UltraWinToolbars
 
         internal void Attach(UltraToolbarsDockArea area) { if (!areas.Contains(area)) areas.Add(area); RequestRefresh(); }
 
-        internal void RequestRefresh() { foreach (var a in areas) a.RequestRefresh(); }
+        internal void RequestRefresh() { if (updating > 0) return; foreach (var a in areas) a.RequestRefresh(); }
 
         internal void OnToolClick(ToolBase tool)
         {
-            ToolClick?.Invoke(this, new ToolClickEventArgs(Tools[tool.Key] ?? tool, null));
+            if (!EventManager.IsEnabled(ToolbarEventIds.ToolClick)) return;
+            ActiveTool = Tools[tool.Key] ?? tool;
+            ToolClick?.Invoke(this, new ToolClickEventArgs(ActiveTool, null));
         }
     }
 
@@ -398,7 +400,7 @@ namespace Infragistics.Win.UltraWinToolbars
                 foreach (var t in bar.Tools)
                 {
                     var shared = SharedOf(t);
-                    if (!shared.Visible || !t.InstanceProps.Visible) continue;
+                    if (!shared.Visible || t.InstanceProps.Visible == DefaultableBoolean.False) continue;
                     if (t.InstanceProps.IsFirstInGroup && strip.Items.Count > 0 && !(strip.Items[strip.Items.Count - 1] is ToolStripSeparator))
                         strip.Items.Add(new ToolStripSeparator());
                     strip.Items.Add(BuildItem(t, shared));
@@ -423,6 +425,29 @@ namespace Infragistics.Win.UltraWinToolbars
             }
             var image = ImageOf(shared, false) ?? shared.AppearancesSmall.AppearanceOnToolbar?.GetImage(manager.ImageListSmall);
             bool imageOnly = image != null && (shared.DisplayStyle == ToolDisplayStyle.Default || shared.DisplayStyle == ToolDisplayStyle.ImageOnlyOnToolbars);
+            if (root is PopupMenuTool popup)
+            {
+                var drop = new ToolStripDropDownButton(shared.Caption, image) { Enabled = shared.Enabled, ToolTipText = shared.ToolTipText ?? shared.Caption,
+                    DisplayStyle = imageOnly ? ToolStripItemDisplayStyle.Image : ToolStripItemDisplayStyle.ImageAndText };
+                AddMenuItems(drop.DropDownItems, popup.Tools);
+                return drop;
+            }
+            if (root is PopupControlContainerTool holder)
+            {
+                var drop = new ToolStripSplitButton(shared.Caption, image) { Enabled = shared.Enabled, ToolTipText = shared.ToolTipText ?? shared.Caption,
+                    DisplayStyle = imageOnly ? ToolStripItemDisplayStyle.Image : ToolStripItemDisplayStyle.ImageAndText };
+                if (holder.Control != null) drop.DropDownItems.Add(new ToolStripControlHost(holder.Control) { AutoSize = false, Size = holder.Control.Size });
+                holder.DropDown = drop;
+                drop.ButtonClick += (s, e) => manager.OnToolClick(root);
+                return drop;
+            }
+            if (root is ComboBoxTool combo)
+            {
+                var box = new ToolStripComboBox { ToolTipText = shared.ToolTipText ?? shared.Caption, Enabled = shared.Enabled, DropDownStyle = ComboBoxStyle.DropDownList };
+                if (combo.ValueList != null) foreach (var item in combo.ValueList.ValueListItems) box.Items.Add(item);
+                box.SelectedIndexChanged += (s, e) => { if (combo.ValueList != null) combo.ValueList.SelectedIndex = box.SelectedIndex; manager.OnToolValueChanged(root); };
+                return box;
+            }
             if (root is LabelTool)
             {
                 return new ToolStripLabel(shared.Caption, image) { DisplayStyle = imageOnly ? ToolStripItemDisplayStyle.Image : ToolStripItemDisplayStyle.ImageAndText, ToolTipText = shared.ToolTipText };
@@ -434,7 +459,7 @@ namespace Infragistics.Win.UltraWinToolbars
                 Enabled = shared.Enabled,
                 Checked = root.Checked
             };
-            button.Click += (s, e) => manager.OnToolClick(root);
+            button.Click += (s, e) => { if (root is StateButtonTool) root.Checked = !root.Checked; manager.OnToolClick(root); };
             return button;
         }
 
@@ -447,10 +472,22 @@ namespace Infragistics.Win.UltraWinToolbars
             foreach (var t in tools)
             {
                 var shared = SharedOf(t);
-                if (!shared.Visible) continue;
-                var item = new ToolStripMenuItem(shared.Caption, ImageOf(shared, false)) { Enabled = shared.Enabled };
-                if (t is PopupMenuTool popup) AddMenuItems(item.DropDownItems, popup.Tools);
-                else { var tool = t; item.Click += (s, e) => manager.OnToolClick(tool); }
+                if (!shared.Visible || t.InstanceProps.Visible == DefaultableBoolean.False) continue;
+                var root = manager.Tools[t.Key] ?? t;
+                if (root is ListTool list)
+                {
+                    foreach (var entry in list.ListToolItems)
+                    {
+                        var listEntry = entry;
+                        var entryItem = new ToolStripMenuItem(entry.Text ?? entry.Key) { Enabled = shared.Enabled };
+                        entryItem.Click += (s, e) => { list.SelectedItem = listEntry; manager.OnToolClick(root); };
+                        items.Add(entryItem);
+                    }
+                    continue;
+                }
+                var item = new ToolStripMenuItem(shared.Caption, ImageOf(shared, false)) { Enabled = shared.Enabled, Checked = root.Checked };
+                if (root is PopupMenuTool popup) AddMenuItems(item.DropDownItems, popup.Tools);
+                else { var tool = root; item.Click += (s, e) => { if (tool is StateButtonTool) tool.Checked = !tool.Checked; manager.OnToolClick(tool); }; }
                 items.Add(item);
             }
         }

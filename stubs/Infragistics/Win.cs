@@ -16,7 +16,7 @@ namespace Infragistics.Win
     public enum VAlign { Default, Top, Middle, Bottom }
 
     /// <summary>Look of an element: colours and image. The image may be an Image, or a key/index into an image list.</summary>
-    public class Appearance
+    public partial class Appearance
     {
         public Appearance() { }
         public Appearance(string key) { Key = key; }

@@ -1,0 +1,255 @@
+// Stand-in for Infragistics (not the vendor's library): the members the main program's window (008 MDIParent)
+// uses beyond the rest of the stand-in: batched updates and event switches of the toolbars manager, where a tool
+// sits, list, combo and pop-up container tools, value lists, docked toolbar places, status panel sizing, and the
+// dock, tabbed MDI and tool tip settings it sets.
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace Infragistics.Win
+{
+    public enum TextTrimming { Default, None, Character, Word, EllipsisCharacter, EllipsisWord, EllipsisPath }
+
+    public partial class Appearance
+    {
+        public TextTrimming TextTrimming { get; set; }
+    }
+
+    /// <summary>The items a combo or list shows, with the one selected.</summary>
+    public class ValueList
+    {
+        public List<ValueListItem> ValueListItems { get; } = new List<ValueListItem>();
+        public int SelectedIndex { get; set; } = -1;
+    }
+}
+
+namespace Infragistics.Win.UltraWinToolbars
+{
+    public enum ToolbarEventIds { ToolClick, ToolValueChanged, AfterToolCloseup, BeforeToolDropdown, BeforeToolbarListDropdown }
+    public enum StateButtonMenuDisplayStyle { Default, DisplayCheckmark, DisplayToolImage }
+    public enum DropDownArrowStyle { Default, None, Standard, Segmented }
+
+    /// <summary>Switches events of the manager off and on; a switched-off event is not raised.</summary>
+    public class EventManager
+    {
+        private readonly HashSet<ToolbarEventIds> off = new HashSet<ToolbarEventIds>();
+        public void SetEnabled(ToolbarEventIds id, bool enabled) { if (enabled) off.Remove(id); else off.Add(id); }
+        public bool IsEnabled(ToolbarEventIds id) { return !off.Contains(id); }
+    }
+
+    public class ToolEventArgs : EventArgs
+    {
+        public ToolEventArgs(ToolBase tool) { Tool = tool; }
+        public ToolBase Tool { get; }
+    }
+    public delegate void ToolEventHandler(object sender, ToolEventArgs e);
+
+    public class ToolDropdownEventArgs : ToolEventArgs
+    {
+        public ToolDropdownEventArgs(ToolBase tool) : base(tool) { }
+    }
+    public delegate void ToolDropdownEventHandler(object sender, ToolDropdownEventArgs e);
+
+    public class BeforeToolbarListDropdownEventArgs : CancelEventArgs { }
+    public delegate void BeforeToolbarListDropdownEventHandler(object sender, BeforeToolbarListDropdownEventArgs e);
+
+    /// <summary>A toolbar or a menu of tools.</summary>
+    public abstract class UltraToolbarBase
+    {
+        public abstract ToolsCollection Tools { get; }
+    }
+
+    public class ToolsCollectionBase : List<ToolBase> { }
+
+    /// <summary>Walks the tools of a collection.</summary>
+    public class ToolEnumerator : IDisposable
+    {
+        private readonly List<ToolBase> tools;
+        private int index = -1;
+        internal ToolEnumerator(List<ToolBase> tools) { this.tools = new List<ToolBase>(tools); }
+        public ToolBase Current { get { return tools[index]; } }
+        public bool MoveNext() { return ++index < tools.Count; }
+        public void Dispose() { }
+    }
+
+    public partial class ToolsCollection
+    {
+        public new ToolEnumerator GetEnumerator() { return new ToolEnumerator(this); }
+        public ToolBase InsertTool(int index, string key)
+        {
+            var root = manager()?.Tools[key];
+            if (root == null) return null;
+            Insert(Math.Min(Math.Max(index, 0), Count), root);
+            manager()?.RequestRefresh();
+            return root;
+        }
+    }
+
+    public partial class ToolBase
+    {
+        /// <summary>The menu that holds the tool, or else the toolbar.</summary>
+        public object Owner { get { return (object)OwningMenu ?? OwningToolbar; } }
+        public PopupMenuTool OwningMenu
+        {
+            get
+            {
+                if (Manager == null) return null;
+                foreach (var t in Manager.Tools)
+                    if (t is PopupMenuTool menu && menu != this && menu.Tools.Contains(this)) return menu;
+                return null;
+            }
+        }
+        public UltraToolbar OwningToolbar { get { return Manager?.Toolbars.Find(b => b.Tools.Contains(this)); } }
+        public bool OwnerIsMenu { get { return OwningMenu != null; } }
+        public bool OwnerIsToolbar { get { return OwningToolbar != null; } }
+    }
+
+    public partial class StateButtonTool
+    {
+        public StateButtonMenuDisplayStyle MenuDisplayStyle { get; set; }
+    }
+
+    public partial class PopupMenuTool
+    {
+        public DropDownArrowStyle DropDownArrowStyle { get; set; }
+        /// <summary>Shows the menu's tools as a context menu at the mouse.</summary>
+        public void ShowPopup()
+        {
+            var menu = new ContextMenuStrip();
+            foreach (var t in Tools)
+            {
+                var root = Manager?.Tools[t.Key] ?? t;
+                var item = new ToolStripMenuItem(root.SharedProps.Caption) { Enabled = root.SharedProps.Enabled, Checked = root.Checked };
+                item.Click += (s, e) => { if (root is StateButtonTool) root.Checked = !root.Checked; Manager?.OnToolClick(root); };
+                menu.Items.Add(item);
+            }
+            menu.Show(Cursor.Position);
+        }
+    }
+
+    /// <summary>One entry of a list tool.</summary>
+    public class ListToolItem
+    {
+        public ListToolItem(string key, string text) { Key = key; Text = text; }
+        public string Key { get; set; }
+        public string Text { get; set; }
+    }
+
+    public class ListToolItemsCollection : List<ListToolItem>
+    {
+        public ListToolItem Add(string key, string text) { var item = new ListToolItem(key, text); Add(item); return item; }
+    }
+
+    /// <summary>A tool that shows its items as menu entries (recent files); a click selects one.</summary>
+    public class ListTool : ToolBase
+    {
+        public ListTool(string key) : base(key) { }
+        public ListToolItemsCollection ListToolItems { get; } = new ListToolItemsCollection();
+        public int MaxItemsToDisplay { get; set; } = 10;
+        public ListToolItem SelectedItem { get; set; }
+    }
+
+    /// <summary>A drop-down list of a value list's items.</summary>
+    public class ComboBoxTool : ToolBase
+    {
+        public ComboBoxTool(string key) : base(key) { }
+        public ValueList ValueList { get; set; }
+        public object SelectedItem { get; set; }
+        public string Text { get; set; }
+    }
+
+    /// <summary>A tool whose drop-down shows a control of the form.</summary>
+    public class PopupControlContainerTool : ToolBase
+    {
+        public PopupControlContainerTool(string key) : base(key) { }
+        public Control Control { get; set; }
+        internal ToolStripDropDownItem DropDown;
+        public void ClosePopup() { DropDown?.HideDropDown(); }
+    }
+
+    public partial class UltraToolbar
+    {
+        public DockedPosition DockedPosition { get; set; } = DockedPosition.Top;
+        public Point FloatingLocation { get; set; }
+        public Size FloatingSize { get; set; }
+    }
+
+    public partial class UltraToolbarsManager
+    {
+        private int updating;
+        public EventManager EventManager { get; } = new EventManager();
+        public bool IsUpdating { get { return updating > 0; } }
+        public void BeginUpdate() { updating++; }
+        public void EndUpdate() { if (updating > 0 && --updating == 0) RequestRefresh(); }
+        /// <summary>The tool last clicked or changed.</summary>
+        public ToolBase ActiveTool { get; private set; }
+        public event ToolEventHandler ToolValueChanged;
+        public event BeforeToolbarListDropdownEventHandler BeforeToolbarListDropdown;
+        public event ToolDropdownEventHandler AfterToolCloseup;
+
+        internal void OnToolValueChanged(ToolBase tool)
+        {
+            if (!EventManager.IsEnabled(ToolbarEventIds.ToolValueChanged)) return;
+            ActiveTool = Tools[tool.Key] ?? tool;
+            ToolValueChanged?.Invoke(this, new ToolEventArgs(ActiveTool));
+        }
+    }
+}
+
+namespace Infragistics.Win.UltraWinStatusBar
+{
+    public enum PanelSizingMode { Default, Fixed, Automatic, Spring, Adjustable }
+
+    public partial class UltraStatusPanel
+    {
+        private PanelSizingMode sizingMode;
+        /// <summary>Spring fills the free width of the bar; Fixed keeps the panel's width.</summary>
+        public PanelSizingMode SizingMode
+        {
+            get { return sizingMode; }
+            set { sizingMode = value; Label.Spring = value == PanelSizingMode.Spring; if (value == PanelSizingMode.Fixed) Label.AutoSize = false; }
+        }
+    }
+
+    public partial class StatusPanelsCollection
+    {
+        public UltraStatusPanel Add(PanelStyle style) { var p = new UltraStatusPanel { Style = style }; Add(p); return p; }
+    }
+}
+
+namespace Infragistics.Win.UltraWinDock
+{
+    public class DockablePaneSettings
+    {
+        public DefaultableBoolean AllowClose { get; set; }
+    }
+
+    public partial class DockableControlPane
+    {
+        public DockableControlPane(Control control) { Control = control; }
+        public DockablePaneSettings Settings { get; } = new DockablePaneSettings();
+        /// <summary>Shows the pane and gives its control the focus.</summary>
+        public void Activate() { Show(); Control?.Focus(); }
+    }
+
+    public partial class UltraDockManager
+    {
+        public DockablePaneSettings DefaultPaneSettings { get; } = new DockablePaneSettings();
+        public ImageList ImageList { get; set; }
+    }
+}
+
+namespace Infragistics.Win.UltraWinTabbedMdi
+{
+    public partial class TabGroupSettings { public int MaxTabWidth { get; set; } }
+    public partial class TabSettings { public Appearance TabAppearance { get; } = new Appearance(); }
+
+    public partial class UltraTabbedMdiManager
+    {
+        public UIElementBorderStyle SplitterBorderStyle { get; set; }
+        public int SplitterWidth { get; set; }
+        public event EventHandler TabGroupActivated;
+    }
+}
