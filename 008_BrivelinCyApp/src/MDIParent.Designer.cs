@@ -120,6 +120,7 @@ namespace Brivelin.CyApp
 		private ManagedPipe ba { get { return mAEIManagedPipe; } set { mAEIManagedPipe = value; } }
 		private Thread bb { get { return mManagedPipeThread; } set { mManagedPipeThread = value; } }
 		private string bc { get { return mEditedDocumentAuxFilename; } set { mEditedDocumentAuxFilename = value; } }
+		private Brivelin.CyCore.Printing.PrintDocument bk { get { return mPrintDocument; } }
 
 		#endregion Fields the other parts name
 
@@ -287,7 +288,7 @@ namespace Brivelin.CyApp
 			this.MainToolbarsManager.Tools.Add(this.cf);
 			Add(this.ca, this.ce, this.cf);
 
-			this.MainToolbarsManager.ToolClick += new ToolClickEventHandler(this.OnToolbarToolClick);
+			this.MainToolbarsManager.ToolClick += new Infragistics.Win.UltraWinToolbars.ToolClickEventHandler(this.OnToolbarToolClick);
 			this.MainToolbarsManager.BeforeToolbarListDropdown += new BeforeToolbarListDropdownEventHandler(this.OnBeforeToolbarListDropdown);
 			this.MainToolbarsManager.ToolValueChanged += new ToolEventHandler(this.OnToolbarListValueChanged);
 			this.MainToolbarsManager.AfterToolCloseup += new ToolDropdownEventHandler(this.OnToolbarClosup);

@@ -145,7 +145,7 @@ namespace Brivelin.CyApp
 			InitializeComponent();
 			SetComponent();
 			RegisterApplicationComponents();
-			mPersistProps = new CyPersistFormProps(this, CyPersistFormProps.PersistType.Position, null, SystemInformation.VirtualScreen, true, "caadOne");
+			mPersistProps = new CyPersistFormProps(this, CyPersistFormProps.PersistType.PositionOnly, null, SystemInformation.VirtualScreen, true, "caadOne");
 
 			mOpenedViewLists = new ArrayList();
 			mOpenedDocumentLists = new ArrayList();
@@ -560,7 +560,7 @@ namespace Brivelin.CyApp
 											IFileTypeCategory argumentCat = FileTypeCategory.Unspecified;
 											switch (cygInfo.ObjectType)
 											{
-												case CygObjectType.BMesh:
+												case CygObjectType.Mesh:
 													argumentCat =
 														IOManager.IOCategories[AECCategoryType.Schrauben];
 													break;

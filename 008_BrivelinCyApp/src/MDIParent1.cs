@@ -233,7 +233,7 @@ namespace Brivelin.CyApp
 		        if(button == MouseButtons.Left && view != null && document != null){
 		            // Pushing the tool onto the document's tool stack starts interactive rectangle
 		            // zooming. The click itself zooms nothing.
-		            ToolRectZoom zoomTool = new ToolRectZoom(document, view.ActiveFoil, (string)null, (Brivelin.CyCore.Cursors.Cursor)null, Tool.ExclusiveMode.None, 2, ToolRectangle.RectType.Rectangle);
+		            ToolRectZoom zoomTool = new ToolRectZoom(document, view.ActiveFoil, (string)null, (Brivelin.CyCore.Cursors.Cursor)null, Tool.ExclusiveMode.Nestable, 2, ToolRectangle.RectType.TwoPoints);
 		            document.ToolStack.Push(zoomTool, true);
 		        }
 		        return true;
@@ -262,7 +262,7 @@ namespace Brivelin.CyApp
 		    if(command == A.MR.L(9556)){
 		        if(document != null){
 		            // Runs for any button as long as a document is open.
-		            document.UpdateAllViews(ViewUpdateReason.ForcedByApp, Brivelin.CyCore.Application.ActiveViewMap);
+		            document.UpdateAllViews(ViewUpdateReason.InvalidateView, Brivelin.CyCore.Application.ActiveViewMap);
 		        }
 		        return true;
 		    }
@@ -295,7 +295,7 @@ namespace Brivelin.CyApp
 		            // state, and then sets the button's Checked from the setting. The button
 		            // therefore shows the setting even if the two had drifted apart.
 		            Brivelin.CyCore.Application.Settings.Grid.Enabled = !Brivelin.CyCore.Application.Settings.Grid.Enabled;
-		            Brivelin.CyCore.Application.Settings.Grid.InvokeEvent(DialogDataEventType.Changed, Brivelin.CyCore.Application.Settings, null);
+		            Brivelin.CyCore.Application.Settings.Grid.InvokeEvent(DialogDataEventType.AppliedToData, Brivelin.CyCore.Application.Settings, null);
 		            StateButtonTool gridButton = bu.Tools[A.MR.L(5954)] as StateButtonTool;
 		            if(gridButton != null){
 		                gridButton.Checked = Brivelin.CyCore.Application.Settings.Grid.Enabled;
@@ -329,7 +329,7 @@ namespace Brivelin.CyApp
 		            // Toggles the line-width display, notifies the Common settings listeners, and
 		            // syncs the button.
 		            Brivelin.CyCore.Application.Settings.Common.ShowLineWidth = !Brivelin.CyCore.Application.Settings.Common.ShowLineWidth;
-		            Brivelin.CyCore.Application.Settings.Common.InvokeEvent(DialogDataEventType.Changed, Brivelin.CyCore.Application.Settings.Common, null);
+		            Brivelin.CyCore.Application.Settings.Common.InvokeEvent(DialogDataEventType.AppliedToData, Brivelin.CyCore.Application.Settings.Common, null);
 		            StateButtonTool lineWidthButton = bu.Tools[A.MR.L(5972)] as StateButtonTool;
 		            if(lineWidthButton != null){
 		                lineWidthButton.Checked = Brivelin.CyCore.Application.Settings.Common.ShowLineWidth;
@@ -341,7 +341,7 @@ namespace Brivelin.CyApp
 		        if(button == MouseButtons.Left){
 		            // Same pattern for guide visibility.
 		            Brivelin.CyCore.Application.Settings.Common.ShowGuides = !Brivelin.CyCore.Application.Settings.Common.ShowGuides;
-		            Brivelin.CyCore.Application.Settings.Common.InvokeEvent(DialogDataEventType.Changed, Brivelin.CyCore.Application.Settings.Common, null);
+		            Brivelin.CyCore.Application.Settings.Common.InvokeEvent(DialogDataEventType.AppliedToData, Brivelin.CyCore.Application.Settings.Common, null);
 		            StateButtonTool guidesButton = bu.Tools[A.MR.L(5999)] as StateButtonTool;
 		            if(guidesButton != null){
 		                guidesButton.Checked = Brivelin.CyCore.Application.Settings.Common.ShowGuides;
@@ -1315,7 +1315,7 @@ namespace Brivelin.CyApp
 		        View3D view3D = ActiveMdiChild as View3D;
 		        ViewMap3D viewMap3D = (view3D != null) ? view3D.ViewMap as ViewMap3D : null;
 		        if(viewMap3D != null && button == MouseButtons.Left){
-		            viewMap3D.DisplayMode = Brivelin.MeltaBex.Public.DisplayMode.Wireframe;
+		            viewMap3D.DisplayMode = Brivelin.MeltaBex.Public.DisplayMode.Wire;
 		            // Copies the chosen item's small image onto its drop-down, so the menu button
 		            // shows the mode last picked.
 		            CopyImageToOwningMenu(tool);
@@ -1326,7 +1326,7 @@ namespace Brivelin.CyApp
 		        View3D view3D = ActiveMdiChild as View3D;
 		        ViewMap3D viewMap3D = (view3D != null) ? view3D.ViewMap as ViewMap3D : null;
 		        if(viewMap3D != null && button == MouseButtons.Left){
-		            viewMap3D.DisplayMode = Brivelin.MeltaBex.Public.DisplayMode.ShadedWithEdges;
+		            viewMap3D.DisplayMode = Brivelin.MeltaBex.Public.DisplayMode.Inklined;
 		            CopyImageToOwningMenu(tool);
 		        }
 		        return true;
@@ -1353,7 +1353,7 @@ namespace Brivelin.CyApp
 		        View3D view3D = ActiveMdiChild as View3D;
 		        ViewMap3D viewMap3D = (view3D != null) ? view3D.ViewMap as ViewMap3D : null;
 		        if(viewMap3D != null && button == MouseButtons.Left){
-		            viewMap3D.DisplayMode = Brivelin.MeltaBex.Public.DisplayMode.Shaded;
+		            viewMap3D.DisplayMode = Brivelin.MeltaBex.Public.DisplayMode.GouraudTextured;
 		            CopyImageToOwningMenu(tool);
 		        }
 		        return true;
@@ -1399,7 +1399,7 @@ namespace Brivelin.CyApp
 		        View3D view3D = ActiveMdiChild as View3D;
 		        ViewMap3D viewMap3D = (view3D != null) ? view3D.ViewMap as ViewMap3D : null;
 		        if(viewMap3D != null && button == MouseButtons.Left){
-		            viewMap3D.BackgroundMode = Brivelin.MeltaBex.Public.BackgroundMode.SolidColor;
+		            viewMap3D.BackgroundMode = Brivelin.MeltaBex.Public.BackgroundMode.SingleColor;
 		            CopyImageToOwningMenu(tool);
 		        }
 		        return true;
@@ -1408,7 +1408,7 @@ namespace Brivelin.CyApp
 		        View3D view3D = ActiveMdiChild as View3D;
 		        ViewMap3D viewMap3D = (view3D != null) ? view3D.ViewMap as ViewMap3D : null;
 		        if(viewMap3D != null && button == MouseButtons.Left){
-		            viewMap3D.BackgroundMode = Brivelin.MeltaBex.Public.BackgroundMode.Gradient;
+		            viewMap3D.BackgroundMode = Brivelin.MeltaBex.Public.BackgroundMode.GradientColors;
 		            CopyImageToOwningMenu(tool);
 		        }
 		        return true;
@@ -1417,7 +1417,7 @@ namespace Brivelin.CyApp
 		        View3D view3D = ActiveMdiChild as View3D;
 		        ViewMap3D viewMap3D = (view3D != null) ? view3D.ViewMap as ViewMap3D : null;
 		        if(viewMap3D != null && button == MouseButtons.Left){
-		            viewMap3D.BackgroundMode = Brivelin.MeltaBex.Public.BackgroundMode.Image;
+		            viewMap3D.BackgroundMode = Brivelin.MeltaBex.Public.BackgroundMode.ImageStretch;
 		            CopyImageToOwningMenu(tool);
 		        }
 		        return true;
@@ -1444,7 +1444,7 @@ namespace Brivelin.CyApp
 		        View3D view3D = ActiveMdiChild as View3D;
 		        ViewMap3D viewMap3D = (view3D != null) ? view3D.ViewMap as ViewMap3D : null;
 		        if(viewMap3D != null && button == MouseButtons.Left){
-		            viewMap3D.BackgroundMode = Brivelin.MeltaBex.Public.BackgroundMode.Environment;
+		            viewMap3D.BackgroundMode = Brivelin.MeltaBex.Public.BackgroundMode.ImageEnvMap;
 		            CopyImageToOwningMenu(tool);
 		        }
 		        return true;
@@ -1568,7 +1568,7 @@ namespace Brivelin.CyApp
 		        if(view3D != null && view3D.ViewMap is ViewMap3D && button == MouseButtons.Left){
 		            // Both material-replace commands build the same tool with different captions.
 		            // Only the final flag differs.
-		            Tool materialTool = new ToolReplaceMaterial(view3D.Document, view3D.ActiveFoil, ResourceHelper.GetString(A.MR.L(12108)), (Brivelin.CyCore.Cursors.Cursor)null, Tool.ExclusiveMode.None, false);
+		            Tool materialTool = new ToolReplaceMaterial(view3D.Document, view3D.ActiveFoil, ResourceHelper.GetString(A.MR.L(12108)), (Brivelin.CyCore.Cursors.Cursor)null, Tool.ExclusiveMode.Nestable, false);
 		            view3D.Document.ToolStack.Push(materialTool, true);
 		        }
 		        return true;
@@ -1576,7 +1576,7 @@ namespace Brivelin.CyApp
 		    if(command == A.MR.L(11951)){
 		        View3D view3D = ActiveMdiChild as View3D;
 		        if(view3D != null && view3D.ViewMap is ViewMap3D && button == MouseButtons.Left){
-		            Tool materialTool = new ToolReplaceMaterial(view3D.Document, view3D.ActiveFoil, ResourceHelper.GetString(A.MR.L(12145)), (Brivelin.CyCore.Cursors.Cursor)null, Tool.ExclusiveMode.None, true);
+		            Tool materialTool = new ToolReplaceMaterial(view3D.Document, view3D.ActiveFoil, ResourceHelper.GetString(A.MR.L(12145)), (Brivelin.CyCore.Cursors.Cursor)null, Tool.ExclusiveMode.Nestable, true);
 		            view3D.Document.ToolStack.Push(materialTool, true);
 		        }
 		        return true;
@@ -1584,7 +1584,7 @@ namespace Brivelin.CyApp
 		    if(command == A.MR.L(11980)){
 		        View3D view3D = ActiveMdiChild as View3D;
 		        if(view3D != null && view3D.ViewMap is ViewMap3D && button == MouseButtons.Left){
-		            Tool materialTool = new ToolEditMaterial(view3D.Document, view3D.ActiveFoil, ResourceHelper.GetString(A.MR.L(12180)), (Brivelin.CyCore.Cursors.Cursor)null, Tool.ExclusiveMode.None);
+		            Tool materialTool = new ToolEditMaterial(view3D.Document, view3D.ActiveFoil, ResourceHelper.GetString(A.MR.L(12180)), (Brivelin.CyCore.Cursors.Cursor)null, Tool.ExclusiveMode.Nestable);
 		            view3D.Document.ToolStack.Push(materialTool, true);
 		        }
 		        return true;
@@ -1592,7 +1592,7 @@ namespace Brivelin.CyApp
 		    if(command == A.MR.L(12005)){
 		        // Needs a graphic view. Any other view type takes the key without acting.
 		        if(button == MouseButtons.Left && view != null && view.IsGraphicView && document != null){
-		            Tool povTool = new ToolPOV(document, view.ActiveFoil, ResourceHelper.GetString(A.MR.L(12211)), (Brivelin.CyCore.Cursors.Cursor)null, Tool.ExclusiveMode.None);
+		            Tool povTool = new ToolPOV(document, view.ActiveFoil, ResourceHelper.GetString(A.MR.L(12211)), (Brivelin.CyCore.Cursors.Cursor)null, Tool.ExclusiveMode.Nestable);
 		            view.Document.ToolStack.Push(povTool, true);
 		        }
 		        return true;

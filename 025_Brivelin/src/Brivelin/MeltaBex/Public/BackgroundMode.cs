@@ -23,5 +23,8 @@ namespace Brivelin.MeltaBex.Public
 		ImageFit,
 		VerticalGradient,
 		HorizontalGradient,
+		// Named by the main program's background menu (008).
+		Sky,
+		None,
 	}
 }

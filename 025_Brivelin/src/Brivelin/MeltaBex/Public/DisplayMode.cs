@@ -26,5 +26,7 @@ namespace Brivelin.MeltaBex.Public
 		Rasterized,
 		RasterizedFull,
 		Outline,
+		// Named by the main program's display-mode menu (008).
+		Transparent,
 	}
 }
