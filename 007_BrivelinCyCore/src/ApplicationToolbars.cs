@@ -10,6 +10,8 @@ namespace Brivelin.CyCore
 		/// </summary>
 		Standard = 0,
 		Window = 1,
-		View3D = 2
+		View3D = 2,
+		// Named by the main program's toolbar lookups (008).
+		GraphicToolList = 3
 	}
 }

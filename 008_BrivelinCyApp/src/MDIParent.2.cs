@@ -656,7 +656,7 @@ namespace Brivelin.CyApp
 				parentData.SubOrHowTools.Add(toolData);
 
 				// Check for which tool type to add.
-				if(parentData.ToolType == ToolsData.TypeOfTool.PopupMenu)
+				if(parentData.ToolType == ToolsData.TypeOfTool.PopupButton)
 				{
 					// Popup parents are looked up by GUID key in bx and assumed to be
 					// PopupMenuTool; the cast throws otherwise.
@@ -664,15 +664,15 @@ namespace Brivelin.CyApp
 
 					ToolBase mainTool;
 					Appearance appearance = new Appearance();
-					if(toolData.ToolType == ToolsData.TypeOfTool.StateButton)
+					if(toolData.ToolType == ToolsData.TypeOfTool.CheckButton)
 					{
 						mainTool = new StateButtonTool(toolData.ToolID.ToString());
 					}
-					else if(toolData.ToolType == ToolsData.TypeOfTool.Button)
+					else if(toolData.ToolType == ToolsData.TypeOfTool.PushButton)
 					{
 						mainTool = new ButtonTool(toolData.ToolID.ToString());
 					}
-					else if(toolData.ToolType == ToolsData.TypeOfTool.PopupMenu)
+					else if(toolData.ToolType == ToolsData.TypeOfTool.PopupButton)
 					{
 						mainTool = new PopupMenuTool(toolData.ToolID.ToString());
 					}

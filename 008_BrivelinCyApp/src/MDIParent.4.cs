@@ -83,9 +83,9 @@ namespace Brivelin.CyApp
 				// doing anything.
 				switch( toolBar )
 				{
-					case ApplicationToolbars.Main: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8094)]; break; //Main Toolbar
+					case ApplicationToolbars.Standard: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8094)]; break; //Main Toolbar
 					case ApplicationToolbars.GraphicToolList: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8111)]; break; //Graphic Toolbar
-					case ApplicationToolbars.Draw3DList: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8124)]; break; //3D Toolbar
+					case ApplicationToolbars.View3D: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8124)]; break; //3D Toolbar
 				}
 				if( actToolbar == null || string.IsNullOrEmpty(key) )
 				{
@@ -134,7 +134,7 @@ namespace Brivelin.CyApp
 			catch(Exception ex)
 			{
 				// trace and continue
-				Logging.Log(this, Str.Res(8213), ex, LoggingType.CERRA);
+				Logging.Log(this, Str.Res(8213), ex, LoggingType.Error);
 				return;
 			}
 			finally
@@ -175,9 +175,9 @@ namespace Brivelin.CyApp
 				// is silently ignored.
 				switch( toolBar )
 				{
-					case ApplicationToolbars.Main: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8094)]; break; //Main Toolbar
+					case ApplicationToolbars.Standard: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8094)]; break; //Main Toolbar
 					case ApplicationToolbars.GraphicToolList: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8111)]; break; //Graphic Toolbar
-					case ApplicationToolbars.Draw3DList: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8124)]; break; //3D Toolbar
+					case ApplicationToolbars.View3D: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8124)]; break; //3D Toolbar
 				}
 				if( actToolbar == null )
 				{
@@ -203,7 +203,7 @@ namespace Brivelin.CyApp
 			catch(Exception ex)
 			{
 				// trace and continue
-				Logging.Log(this, Str.Res(8248), ex, LoggingType.CERRA);
+				Logging.Log(this, Str.Res(8248), ex, LoggingType.Error);
 				return;
 			}
 			finally
@@ -489,7 +489,7 @@ namespace Brivelin.CyApp
 			catch( Exception ex )
 			{
 				// trace and continue
-				Logging.Log(this, Str.Res(8486), ex.Message, LoggingType.CERRA);
+				Logging.Log(this, Str.Res(8486), ex.Message, LoggingType.Error);
 			}
 		}
 
@@ -936,34 +936,34 @@ namespace Brivelin.CyApp
 
 			// Loaders and writers are appended to the registry for each file type, so each call to
 			// this method registers them again.
-			IORegister documentRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.CDD_FTYPE_CADD];
+			IORegister documentRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.Document];
 			// to load ...
 			int ix_x_loaders = documentRegister.Loaders.Add(new Brivelin.CyCore.Serialization.DocumentLoader());
 			// ... and to save cadd docs
 			int ix_x_writers = documentRegister.Writers.Add(new Brivelin.CyCore.Serialization.DocumentWriter());
 
 			// Load Symbols
-			IORegister symbolRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.CDD_FTYPE_CDS];
+			IORegister symbolRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.Symbol];
 			symbolRegister.Loaders.Add(new SymbolLoader());
 
 			// Export data report
-			IORegister dataReportRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.CDD_FTYPE_REPORT];
+			IORegister dataReportRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.Report];
 			ReportWriter dataReport = new ReportWriter(new ReportData());
 			int ix_x_writers_report = dataReportRegister.Writers.Add(dataReport);
 			
 			// Report template
-			IORegister reportTemplateRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.CDD_FTYPE_CDT];
+			IORegister reportTemplateRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.ReportTemplate];
 			reportTemplateRegister.Loaders.Add(new ReportTemplateLoader());
 			
-			IORegister stlRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.CDD_FTYPE_STL];
+			IORegister stlRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.Mesh];
 
 			// init AECManager
 			AECManager.Initialize();
 
 			// The handlers are attached with +=, so calling this method twice would run each
 			// document event handler twice.
-			Application.DocManager.DocumentLoaded +=new DocumentEventHandler(MDIParent_DocumentLoaded);
-			Application.DocManager.DocumentWritten +=new DocumentEventHandler(MDIParent_DocumentWritten);
+			Application.DocManager.DocumentLoaded +=new DocumentEventHandler(SetActiveDocument);
+			Application.DocManager.DocumentWritten +=new DocumentEventHandler(OnDeleteDocument);
 		}
 #endregion
 		//----------------------------------------------------

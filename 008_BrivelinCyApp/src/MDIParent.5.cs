@@ -17,6 +17,7 @@ using Infragistics.Win;
 using Infragistics.Win.UltraWinTabbedMdi;
 using Infragistics.Win.UltraWinToolbars;
 using Application = Brivelin.CyCore.Application;
+using ToolClickEventHandler = Brivelin.CyCore.PlugIn.ToolClickEventHandler;
 
 namespace Brivelin.CyApp
 {
@@ -124,7 +125,7 @@ namespace Brivelin.CyApp
 		{
 			try
 			{
-				ba = new ManagedPipe( "CyStartEventPipe", ManagedPipe.ManagedPipeType.InputOutput,
+				ba = new ManagedPipe( "CyStartEventPipe", ManagedPipe.ManagedPipeType.Server,
 					ManagedPipe.BlockingMode.Wait, 4096 );
 				ba.Open();
 
@@ -270,11 +271,11 @@ namespace Brivelin.CyApp
 			ToolBase currentTool;
 			Infragistics.Win.Appearance toolAppearance = new Infragistics.Win.Appearance();
 
-			if( toolsEntry.ToolType == ToolsData.TypeOfTool.StateButtonTool )
+			if( toolsEntry.ToolType == ToolsData.TypeOfTool.CheckButton )
 				currentTool = new StateButtonTool( toolsEntry.ToolID.ToString() );
-			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.ButtonTool )
+			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.PushButton )
 				currentTool = new ButtonTool( toolsEntry.ToolID.ToString() );
-			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.PopupMenuTool )
+			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.PopupButton )
 			{
 				currentTool = new PopupMenuTool( toolsEntry.ToolID.ToString() );
 				( currentTool as PopupMenuTool ).DropDownArrowStyle = DropDownArrowStyle.Segmented;
@@ -295,7 +296,7 @@ namespace Brivelin.CyApp
 
 			ToolBase tb;
 			tb = bx.Tools.AddTool( currentTool.Key );
-			if( toolsEntry.ToolBarSetting == eToolBarSetting.Hide )
+			if( toolsEntry.ToolBarSetting == eToolBarSetting.invisible )
 			{
 				MainToolbarsCommands.SetToolbarVisiblity( toolsEntry.ToolID.ToString(), toolsEntry.ToolBarSetting, MainToolbarsManager.Tools );
 			}
@@ -311,18 +312,18 @@ namespace Brivelin.CyApp
 				firstOneInGroup = false;
 			}
 
-			if( toolsEntry.ToolType == ToolsData.TypeOfTool.PopupMenuTool && toolsEntry.SubOrHowTools != null )
+			if( toolsEntry.ToolType == ToolsData.TypeOfTool.PopupButton && toolsEntry.SubOrHowTools != null )
 			{
 				foreach( ToolsData subToolsEntry in toolsEntry.SubOrHowTools )
 				{
 					ToolBase currentSubTool;
 					Infragistics.Win.Appearance subToolAppearance = new Infragistics.Win.Appearance();
 
-					if( subToolsEntry.ToolType == ToolsData.TypeOfTool.StateButtonTool )
+					if( subToolsEntry.ToolType == ToolsData.TypeOfTool.CheckButton )
 						currentSubTool = new StateButtonTool( subToolsEntry.ToolID.ToString() );
-					else if( subToolsEntry.ToolType == ToolsData.TypeOfTool.ButtonTool )
+					else if( subToolsEntry.ToolType == ToolsData.TypeOfTool.PushButton )
 						currentSubTool = new ButtonTool( subToolsEntry.ToolID.ToString() );
-					else if( subToolsEntry.ToolType == ToolsData.TypeOfTool.PopupMenuTool )
+					else if( subToolsEntry.ToolType == ToolsData.TypeOfTool.PopupButton )
 						currentSubTool = new PopupMenuTool( subToolsEntry.ToolID.ToString() );
 					else
 						continue;
@@ -399,7 +400,7 @@ namespace Brivelin.CyApp
 			if( Application.DocList.Count == 0 )
 				bEnabled = false;
 
-			if( entry.MenuEntryType == MenuEntry.EntryType.ButtonTool )
+			if( entry.MenuEntryType == MenuEntry.EntryType.Entry )
 			{
 				ButtonTool bt = new ButtonTool( entry.EntryID.ToString() );
 				if( entry.DocumentRelated )
@@ -409,7 +410,7 @@ namespace Brivelin.CyApp
 				int index = MainToolbarsManager.Tools.Add( newTool );
 				container.Add( new KeyValuePair<ToolBase, MenuEntry>( newTool, entry ) );
 			}
-			else if( entry.MenuEntryType == MenuEntry.EntryType.StateButtonTool )
+			else if( entry.MenuEntryType == MenuEntry.EntryType.StateEntry )
 			{
 				StateButtonTool sbt = new StateButtonTool( entry.EntryID.ToString() );
 				if( entry.DocumentRelated )
@@ -434,7 +435,7 @@ namespace Brivelin.CyApp
 				MainToolbarsManager.Tools.Add( newTool );
 				container.Add( new KeyValuePair<ToolBase, MenuEntry>( newTool, entry ) );
 			}
-			else if( entry.MenuEntryType == MenuEntry.EntryType.PopupMenuTool )
+			else if( entry.MenuEntryType == MenuEntry.EntryType.SubMenu )
 			{
 				PopupMenuTool pmt = new PopupMenuTool( entry.EntryID.ToString() );
 				pmt.DropDownArrowStyle = DropDownArrowStyle.None;
@@ -493,11 +494,11 @@ namespace Brivelin.CyApp
 			ToolBase currentHowTool;
 			Infragistics.Win.Appearance toolAppearance = new Infragistics.Win.Appearance();
 
-			if( toolsEntry.ToolType == ToolsData.TypeOfTool.StateButtonTool )
+			if( toolsEntry.ToolType == ToolsData.TypeOfTool.CheckButton )
 				currentHowTool = new StateButtonTool( toolsEntry.ToolID.ToString() );
-			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.ButtonTool )
+			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.PushButton )
 				currentHowTool = new ButtonTool( toolsEntry.ToolID.ToString() );
-			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.PopupMenuTool )
+			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.PopupButton )
 				currentHowTool = new PopupMenuTool( toolsEntry.ToolID.ToString() );
 			else
 				return;
@@ -522,7 +523,7 @@ namespace Brivelin.CyApp
 				{
 					int index = MainToolbarsManager.Tools.Add( currentHowTool );
 					ToolBase tb = bz.Tools.AddTool( currentHowTool.Key );
-					if( toolsEntry.ToolBarSetting == eToolBarSetting.Hide )
+					if( toolsEntry.ToolBarSetting == eToolBarSetting.invisible )
 					{
 						MainToolbarsCommands.SetToolbarVisiblity( toolsEntry.ToolID.ToString(), toolsEntry.ToolBarSetting, MainToolbarsManager.Tools );
 					}

@@ -183,7 +183,7 @@ namespace Brivelin.CyApp
                             // Panel and Tool types call their right-click handler if they have
                             // one, and otherwise show their sub-tools; both stop the search at the
                             // first match.
-                            if (toolsData.ToolType == Brivelin.CyCore.PlugIn.ToolsData.TypeOfTool.Panel || toolsData.ToolType == Brivelin.CyCore.PlugIn.ToolsData.TypeOfTool.Tool)
+                            if (toolsData.ToolType == Brivelin.CyCore.PlugIn.ToolsData.TypeOfTool.PushButton || toolsData.ToolType == Brivelin.CyCore.PlugIn.ToolsData.TypeOfTool.PushButton)
                             {
                                 //우클릭 EventHandler를 가짐.
                                 if (toolsData.ToolRightClickHandler != null)
@@ -198,7 +198,7 @@ namespace Brivelin.CyApp
 
                             // For a Popup tool, only the first checked state button that maps to a
                             // sub-tool is handled.
-                            if (toolsData.ToolType == Brivelin.CyCore.PlugIn.ToolsData.TypeOfTool.Popup)
+                            if (toolsData.ToolType == Brivelin.CyCore.PlugIn.ToolsData.TypeOfTool.PopupButton)
                             {
                                 var pmTool = tool as PopupMenuTool;
                                 if (pmTool == null) return;
@@ -490,7 +490,7 @@ namespace Brivelin.CyApp
             {
                 // A first-level Popup tool clicked directly: the sub-tool under its checked item
                 // is resolved and handled as if it had been clicked.
-                if (subToolsData == null && toolsData.ToolType == Brivelin.CyCore.PlugIn.ToolsData.TypeOfTool.Popup
+                if (subToolsData == null && toolsData.ToolType == Brivelin.CyCore.PlugIn.ToolsData.TypeOfTool.PopupButton
                     && toolsData.ToolID.ToString() == tool.Key && toolsData.SubOrHowTools != null)
                 {
                     // If no item is checked, or the checked key fails to parse, checkedID stays

@@ -291,15 +291,15 @@ namespace Brivelin.CyApp
 
                 // A tool type other than STATE, BUTTON or MENU adds nothing. The key is the ToolID
                 // text, so two descriptors with the same ID share one tool.
-                if (toolDescriptor.ToolType == ToolsData.TypeOfTool.STATE)
+                if (toolDescriptor.ToolType == ToolsData.TypeOfTool.CheckButton)
                 {
                     newTool = new StateButtonTool(toolDescriptor.ToolID.ToString());
                 }
-                else if (toolDescriptor.ToolType == ToolsData.TypeOfTool.BUTTON)
+                else if (toolDescriptor.ToolType == ToolsData.TypeOfTool.PushButton)
                 {
                     newTool = new ButtonTool(toolDescriptor.ToolID.ToString());
                 }
-                else if (toolDescriptor.ToolType == ToolsData.TypeOfTool.MENU)
+                else if (toolDescriptor.ToolType == ToolsData.TypeOfTool.PopupButton)
                 {
                     newTool = new PopupMenuTool(toolDescriptor.ToolID.ToString());
                 }

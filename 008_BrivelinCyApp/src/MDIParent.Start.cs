@@ -4,6 +4,8 @@ using System.Threading;
 using System.Windows.Forms;
 using Infragistics.Win.UltraWinToolbars;
 using Brivelin.PrilaZo;
+using Brivelin.CyCore;
+using Brivelin.CyCore.PlugIn;
 using ViewMap3D = Brivelin.CyCore.ViewMap3D;
 
 namespace Brivelin.CyApp
@@ -140,6 +142,41 @@ namespace Brivelin.CyApp
 		private void SetCurrentViewToggles(bool enabled, ViewMap3D viewMap)
 		{
 			UpdateViewTools(enabled, viewMap);
+		}
+
+		private void L(ref bool firstOneInGroup, ImageList imageList, ToolsData toolsEntry)
+		{
+			_CreateNewToolFromToolsData(ref firstOneInGroup, imageList, toolsEntry);
+		}
+
+		private void L(ImageList imageList, ToolsData toolsEntry)
+		{
+			_CreateMoreToolsForPopupMenuRecursively(imageList, toolsEntry);
+		}
+
+		private void L(ImageList imageList, ToolsData toolsEntry, bool setChecked)
+		{
+			_CreateMoreToolsForPopupMenu(imageList, toolsEntry, setChecked);
+		}
+
+		private void CallPlugInToolsHandler(object toolHandler, IView activeView, Guid toolGuid, CategoryToolsData categoryData, ToolsData toolData)
+		{
+			_ButtonToolClick(toolHandler, activeView, toolGuid, categoryData, toolData);
+		}
+
+		private void InvokeCategoryToolHandler(object toolHandler, IView activeView, Guid toolGuid, CategoryToolsData categoryData, ToolsData toolData)
+		{
+			_ButtonToolClick(toolHandler, activeView, toolGuid, categoryData, toolData);
+		}
+
+		/// <summary>
+		/// Opens the file a second start or another program handed over through the pipe.
+		/// </summary>
+		private void _OpenMDIWinPipeFirstDocument()
+		{
+			string fileName = bc;
+			if (!string.IsNullOrEmpty(fileName) && System.IO.File.Exists(fileName))
+				Brivelin.CyCore.Application.DocManager.OpenDocument(fileName);
 		}
 
 		#endregion The readable helpers under the names the other parts call

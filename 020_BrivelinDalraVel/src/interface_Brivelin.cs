@@ -29,7 +29,12 @@ namespace Brivelin.DalraVel
         click,
         clicked,
         checkRoofDetailsVisible,
-        toolIsDisnabled
+        toolIsDisnabled,
+        // Named by the main program's toolbar events (008).
+        TOOLUSED,
+        MOUSEDOWN,
+        MOUSEMOVE,
+        MOUSEUP
     }
 
     /// <summary>

@@ -74,6 +74,12 @@ namespace Infragistics.Win.UltraWinToolbars
         public void Dispose() { }
     }
 
+    /// <summary>The manager's own tools, the ones the placings share.</summary>
+    public class RootToolsCollection : ToolsCollection
+    {
+        public RootToolsCollection(Func<UltraToolbarsManager> manager) : base(manager) { }
+    }
+
     public partial class ToolsCollection
     {
         public new ToolEnumerator GetEnumerator() { return new ToolEnumerator(this); }
@@ -140,6 +146,9 @@ namespace Infragistics.Win.UltraWinToolbars
     public class ListToolItemsCollection : List<ListToolItem>
     {
         public ListToolItem Add(string key, string text) { var item = new ListToolItem(key, text); Add(item); return item; }
+        public bool Exists(string key) { return IndexOf(key) >= 0; }
+        public int IndexOf(string key) { return FindIndex(i => i.Key == key); }
+        public ListToolItem Insert(int index, string key, string text) { var item = new ListToolItem(key, text); Insert(index, item); return item; }
     }
 
     /// <summary>A tool that shows its items as menu entries (recent files); a click selects one.</summary>

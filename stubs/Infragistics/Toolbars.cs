@@ -245,14 +245,14 @@ namespace Infragistics.Win.UltraWinToolbars
     public partial class UltraToolbarsManager : Component, ISupportInitialize
     {
         private readonly List<UltraToolbarsDockArea> areas = new List<UltraToolbarsDockArea>();
-        public UltraToolbarsManager() { Tools = new ToolsCollection(() => this); Ribbon = new Ribbon(this); Toolbars = new ToolbarsCollection { Manager = this }; }
+        public UltraToolbarsManager() { Tools = new RootToolsCollection(() => this); Ribbon = new Ribbon(this); Toolbars = new ToolbarsCollection { Manager = this }; }
         public ToolbarsCollection Toolbars { get; }
         public ToolbarSettings ToolbarSettings { get; } = new ToolbarSettings();
         public DefaultableBoolean AlwaysShowMenusExpanded { get; set; }
         public RuntimeCustomizationOptions RuntimeCustomizationOptions { get; set; }
         public bool ShowQuickCustomizeButton { get; set; }
         public UltraToolbarsManager(IContainer container) : this() { container?.Add(this); }
-        public ToolsCollection Tools { get; }
+        public RootToolsCollection Tools { get; }
         public Ribbon Ribbon { get; }
         public ContainerControl DockWithinContainer { get; set; }
         public Type DockWithinContainerBaseType { get; set; }

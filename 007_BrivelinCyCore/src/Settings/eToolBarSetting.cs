@@ -12,5 +12,8 @@ namespace Brivelin.CyCore.Settings
 		invisible			= 0x0000,
 		visible				= 0x0001,
 		disable_tooltip		= 0x0002,
+		// Named by the main program's toolbar settings (008).
+		Disable				= 0x0004,
+		FUNCTION_NOT_AVAILABLE	= 0x0008,
 	}
 }

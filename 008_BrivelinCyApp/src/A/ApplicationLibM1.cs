@@ -33,7 +33,7 @@ namespace A
 
 				if (null != tool.SharedProps) /* check is necessary */
 				{
-					if (setting != eToolBarSetting.Hide)
+					if (setting != eToolBarSetting.invisible)
 					{
 						tool.SharedProps.Visible = true;
 						// Disable keeps the tool visible and only changes its cursor. Whatever
@@ -53,7 +53,7 @@ namespace A
 			}
 			catch (Exception e)
 			{
-				Logging.Log(null, e.StackTrace, LoggingType.DebugAll); ;
+				Logging.Log(null, e.StackTrace, LoggingType.Debug); ;
 				return false;
 			}
 		}
@@ -67,13 +67,13 @@ namespace A
 				{
 					// Hide is not possible for SaveAs because, as noted, no dialog is allowed.
 					// Save and SaveAll depend on SaveAs and are therefore locked together with it.
-					ToolBarSettings.MainMenu.FileMenu.saveAs = eToolBarSetting.Disable; /* no dialog allowed so that eToolBarSetting.Hide does not work for SaveAs */
+					ToolBarSettings.MainMenu.FileMenu.saveAs = eToolBarSetting.Disable; /* no dialog allowed so that eToolBarSetting.invisible does not work for SaveAs */
 					ToolBarSettings.StandardBar.save = eToolBarSetting.Disable; /* save does not work without SaveAs */
 					ToolBarSettings.StandardBar.saveAll = eToolBarSetting.Disable; /* saveAll does not work without SaveAs */
 
 					ToolBarSettings.StandardBar.print = eToolBarSetting.Disable; /* printing via Cyphox which invokes save and therefore locks print in demo mode */
 
-					ToolBarSettings.WindowsBar.savePicture = eToolBarSetting.Disable; /* no dialog allowed so that eToolBarSetting.Hide does not work for SavePicture */
+					ToolBarSettings.WindowsBar.savePicture = eToolBarSetting.Disable; /* no dialog allowed so that eToolBarSetting.invisible does not work for SavePicture */
 				}
 				if (!GlobalConfig.bToolbarsEnable)
 				{
@@ -81,73 +81,73 @@ namespace A
 				}
 				// Any value other than Show, Hide included, becomes Disable. These tools therefore
 				// always remain visible.
-				if (ToolBarSettings.WindowsBar.new2DView != eToolBarSetting.Show)
+				if (ToolBarSettings.WindowsBar.new2DView != eToolBarSetting.visible)
 				{
 					ToolBarSettings.WindowsBar.new2DView = eToolBarSetting.Disable;
 				}
-				if (ToolBarSettings.WindowsBar.new3DView != eToolBarSetting.Show)
+				if (ToolBarSettings.WindowsBar.new3DView != eToolBarSetting.visible)
 				{
 					ToolBarSettings.WindowsBar.new3DView = eToolBarSetting.Disable;
 				}
-				if (ToolBarSettings.WindowsBar.newSectionView != eToolBarSetting.Show)
+				if (ToolBarSettings.WindowsBar.newSectionView != eToolBarSetting.visible)
 				{
 					ToolBarSettings.WindowsBar.newSectionView = eToolBarSetting.Disable;
 				}
-				if (ToolBarSettings.WindowsBar.fullscreenWalkthrough != eToolBarSetting.Show)
+				if (ToolBarSettings.WindowsBar.fullscreenWalkthrough != eToolBarSetting.visible)
 				{
 					ToolBarSettings.WindowsBar.fullscreenWalkthrough = eToolBarSetting.Disable;
 				}
-				if (ToolBarSettings.WindowsBar.setPointOfView != eToolBarSetting.Show)
+				if (ToolBarSettings.WindowsBar.setPointOfView != eToolBarSetting.visible)
 				{
 					ToolBarSettings.WindowsBar.setPointOfView = eToolBarSetting.Disable;
 				}
 
-				if (ToolBarSettings.WindowsBar.perspectiveView != eToolBarSetting.Show)
+				if (ToolBarSettings.WindowsBar.perspectiveView != eToolBarSetting.visible)
 				{
 					ToolBarSettings.WindowsBar.perspectiveView = eToolBarSetting.Disable;
 				}
 
-				if (ToolBarSettings.View3DBar.viewOrtho != eToolBarSetting.Show)
+				if (ToolBarSettings.View3DBar.viewOrtho != eToolBarSetting.visible)
 				{
 					ToolBarSettings.View3DBar.viewOrtho = eToolBarSetting.Disable;
 				}
-				if (ToolBarSettings.View3DBar.replaceMaterial != eToolBarSetting.Show)
+				if (ToolBarSettings.View3DBar.replaceMaterial != eToolBarSetting.visible)
 				{
 					ToolBarSettings.View3DBar.replaceMaterial = eToolBarSetting.Disable;
 				}
-				if (ToolBarSettings.View3DBar.replaceTexture != eToolBarSetting.Show)
+				if (ToolBarSettings.View3DBar.replaceTexture != eToolBarSetting.visible)
 				{
 					ToolBarSettings.View3DBar.replaceTexture = eToolBarSetting.Disable;
 				}
-				if (ToolBarSettings.View3DBar.editMaterial != eToolBarSetting.Show)
+				if (ToolBarSettings.View3DBar.editMaterial != eToolBarSetting.visible)
 				{
 					ToolBarSettings.View3DBar.editMaterial = eToolBarSetting.Disable;
 				}
-				if (ToolBarSettings.View3DBar.raytrace != eToolBarSetting.Show)
+				if (ToolBarSettings.View3DBar.raytrace != eToolBarSetting.visible)
 				{
 					ToolBarSettings.View3DBar.raytrace = eToolBarSetting.Disable;
 				}
-				if (ToolBarSettings.View3DBar.walkthroughMode != eToolBarSetting.Show)
+				if (ToolBarSettings.View3DBar.walkthroughMode != eToolBarSetting.visible)
 				{
 					ToolBarSettings.View3DBar.walkthroughMode = eToolBarSetting.Disable;
 				}
 
-				if (ToolBarSettings.View3DBar.DisplayModeTool.dispHiddenLine != eToolBarSetting.Show)
+				if (ToolBarSettings.View3DBar.DisplayModeTool.dispHiddenLine != eToolBarSetting.visible)
 				{
 					ToolBarSettings.View3DBar.DisplayModeTool.dispHiddenLine = eToolBarSetting.Disable;
 				}
-				if (ToolBarSettings.View3DBar.DisplayModeTool.dispInklined != eToolBarSetting.Show)
+				if (ToolBarSettings.View3DBar.DisplayModeTool.dispInklined != eToolBarSetting.visible)
 				{
 					ToolBarSettings.View3DBar.DisplayModeTool.dispInklined = eToolBarSetting.Disable;
 				}
-				if (ToolBarSettings.View3DBar.DisplayModeTool.dispFullFeatured != eToolBarSetting.Show)
+				if (ToolBarSettings.View3DBar.DisplayModeTool.dispFullFeatured != eToolBarSetting.visible)
 				{
 					ToolBarSettings.View3DBar.DisplayModeTool.dispFullFeatured = eToolBarSetting.Disable;
 				}
 			}
 			catch (Exception e)
 			{
-				Logging.Log(null, e.StackTrace, LoggingType.DebugAll);
+				Logging.Log(null, e.StackTrace, LoggingType.Debug);
 			}
 		}
 
@@ -228,7 +228,7 @@ namespace A
 			}
 			catch (Exception e)
 			{
-				Logging.Log(null, e.StackTrace, LoggingType.DebugAll);
+				Logging.Log(null, e.StackTrace, LoggingType.Debug);
 			}
 		}
 
@@ -254,7 +254,7 @@ namespace A
 			}
 			catch (Exception e)
 			{
-				Logging.Log(null, e.StackTrace, LoggingType.DebugAll);
+				Logging.Log(null, e.StackTrace, LoggingType.Debug);
 			}
 		}
 	}
