@@ -45,7 +45,7 @@ namespace Brivelin.CyApp
                 {
                     if (this.bw.Tools[A.MR.L(5587)] is PopupMenuTool displayMenu)
                     {
-                        if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.Solid)
+                        if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.Wire)
                         {
                             if (displayMenu.Tools[A.MR.L(5610)] is StateButtonTool displayTool)
                             {
@@ -54,7 +54,7 @@ namespace Brivelin.CyApp
                                     displayTool.SharedProps.AppearancesSmall.Appearance.Image;
                             }
                         }
-                        else if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.Wireframe)
+                        else if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.Inklined)
                         {
                             if (displayMenu.Tools[A.MR.L(5627)] is StateButtonTool displayTool)
                             {
@@ -63,7 +63,7 @@ namespace Brivelin.CyApp
                                     displayTool.SharedProps.AppearancesSmall.Appearance.Image;
                             }
                         }
-                        else if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.Hiddenlines)
+                        else if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.Transparent)
                         {
                             if (displayMenu.Tools[A.MR.L(5652)] is StateButtonTool displayTool)
                             {
@@ -72,7 +72,7 @@ namespace Brivelin.CyApp
                                     displayTool.SharedProps.AppearancesSmall.Appearance.Image;
                             }
                         }
-                        else if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.Textured)
+                        else if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.HiddenLine)
                         {
                             if (displayMenu.Tools[A.MR.L(5685)] is StateButtonTool displayTool)
                             {
@@ -81,7 +81,7 @@ namespace Brivelin.CyApp
                                     displayTool.SharedProps.AppearancesSmall.Appearance.Image;
                             }
                         }
-                        else if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.TexturedWireframe)
+                        else if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.GouraudTextured)
                         {
                             if (displayMenu.Tools[A.MR.L(5702)] is StateButtonTool displayTool)
                             {
@@ -99,7 +99,7 @@ namespace Brivelin.CyApp
 
                     if (this.bw.Tools[A.MR.L(5779)] is PopupMenuTool backgroundMenu)
                     {
-                        if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.Solid)
+                        if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.None)
                         {
                             if (backgroundMenu.Tools[A.MR.L(5808)] is StateButtonTool backgroundTool)
                             {
@@ -109,7 +109,7 @@ namespace Brivelin.CyApp
                                 return;
                             }
                         }
-                        else if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.Gradient)
+                        else if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.ImageEnvMap)
                         {
                             if (backgroundMenu.Tools[A.MR.L(5827)] is StateButtonTool backgroundTool)
                             {
@@ -119,7 +119,7 @@ namespace Brivelin.CyApp
                                 return;
                             }
                         }
-                        else if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.Bitmap)
+                        else if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.SingleColor)
                         {
                             if (backgroundMenu.Tools[A.MR.L(5852)] is StateButtonTool backgroundTool)
                             {
@@ -129,7 +129,7 @@ namespace Brivelin.CyApp
                                 return;
                             }
                         }
-                        else if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.BitmapWallpaper)
+                        else if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.GradientColors)
                         {
                             if (backgroundMenu.Tools[A.MR.L(5867)] is StateButtonTool backgroundTool)
                             {
@@ -139,7 +139,7 @@ namespace Brivelin.CyApp
                                 return;
                             }
                         }
-                        else if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.Gradients)
+                        else if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.ImageStretch)
                         {
                             if (backgroundMenu.Tools[A.MR.L(5890)] is StateButtonTool backgroundTool)
                             {
@@ -149,7 +149,7 @@ namespace Brivelin.CyApp
                                 return;
                             }
                         }
-                        else if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.Texture)
+                        else if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.Sky)
                         {
                             if (backgroundMenu.Tools[A.MR.L(5917)] is StateButtonTool backgroundTool)
                             {

@@ -36,14 +36,14 @@ namespace Brivelin.CyApp
 		}
 
 		/// <summary>
-		/// Runs after construction, before the message loop: title, icon and background, saved
-		/// toolbars and recent files, the cultures menu, the catalog folders, the document viewer
-		/// and the pipe listener that opens files other programs hand over.
+		/// Runs after construction, before the message loop: title, icon and background, the
+		/// cultures menu, the catalog folders, the document viewer and the pipe listener that
+		/// opens files other programs hand over (HandleLoaded then loads the saved toolbars and
+		/// recent files).
 		/// </summary>
 		internal void PostInitialize()
 		{
 			_InitDocumentFormUIFromStorage();
-			_LoadSettings();
 			_AddCulturesListToToolbarMenu();
 			InitializeCatalogDirectories();
 			RegisterDrawManagerToolbox();
@@ -157,6 +157,21 @@ namespace Brivelin.CyApp
 		private void L(ImageList imageList, ToolsData toolsEntry, bool setChecked)
 		{
 			_CreateMoreToolsForPopupMenu(imageList, toolsEntry, setChecked);
+		}
+
+		private void P(bool enableOrDisable)
+		{
+			_DoDocumentRelatedEnableOrDisable(enableOrDisable);
+		}
+
+		private object P(ToolBase tool, MouseButtons button)
+		{
+			return ToolbarToolOnMouseDown(tool, button);
+		}
+
+		private void InitializeApplicationMRU()
+		{
+			_LoadSettings();
 		}
 
 		private void CallPlugInToolsHandler(object toolHandler, IView activeView, Guid toolGuid, CategoryToolsData categoryData, ToolsData toolData)
