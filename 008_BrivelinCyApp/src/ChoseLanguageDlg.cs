@@ -272,7 +272,7 @@ namespace Brivelin.CyApp
     public ActCtxImpl(bool act)
     {
       // initialize cookie with zero
-      m_cookie = 0;
+      m_cookie = IntPtr.Zero;
 
       if (act)
       {
@@ -294,7 +294,7 @@ namespace Brivelin.CyApp
           if (!Kernel32Api.ActivateActCtx(s_ahActCtx, ref m_cookie))
           {
             // on error, disable actctx. Subsequent calls to IDisposable.Dispose will be no-op when cookie == 0
-            m_cookie = 0;
+            m_cookie = IntPtr.Zero;
           }
         }
       }
@@ -320,7 +320,7 @@ namespace Brivelin.CyApp
     {
       // A zero cookie means nothing was activated or it was already deactivated, which makes
       // repeated Dispose calls harmless.
-      if (m_cookie == 0)
+      if (m_cookie == IntPtr.Zero)
       {
         return;
       }
@@ -332,7 +332,7 @@ namespace Brivelin.CyApp
         // mark the cookie as disabled
         // we do not know whether the ActCtx has successfully deactivated if we got an exception along the way so in 
         // this case the application will crash anyway
-        m_cookie = 0;
+        m_cookie = IntPtr.Zero;
       }
 
       // it is OK to ignore the call to ReleaseActCtx on error - it will be released when the process exits	
@@ -399,7 +399,7 @@ namespace Brivelin.CyApp
     }
 
     // instance data
-    int m_cookie;
+    IntPtr m_cookie;
     static Kernel32Api.ACTCTX s_enableThemingActivationContext;
     static IntPtr s_ahActCtx;
     static bool s_actCtxValid;
