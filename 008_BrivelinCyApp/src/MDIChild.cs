@@ -53,7 +53,7 @@ namespace Brivelin.CyApp
       this.viewMap = null;
 
       // Only the window size is persisted for this view.
-      this.formProps = new CyPersistFormProps(this, CyPersistFormProps.PersistType.PersistSize, formProps, Rectangle.Empty);
+      this.formProps = new CyPersistFormProps(this, CyPersistFormProps.PersistType.AllProps, formProps, Rectangle.Empty);
 
       this.Closing += new System.ComponentModel.CancelEventHandler(this.ViewClosing);
       this.Closed += new System.EventHandler(this.ViewClosed);

@@ -94,6 +94,14 @@ namespace Brivelin.CyApp
 			button_ToolValueChanged(tool, button);
 		}
 
+		/// <summary>
+		/// Whether the views show object tool tips: the state of the tool that records it (bd).
+		/// </summary>
+		internal bool ToolTipEnabled
+		{
+			get { return bd; }
+		}
+
 		#endregion Click dispatch
 
 		#region Actions ExecuteToolCommand calls

@@ -13,7 +13,7 @@ namespace Infragistics.Win.UltraWinDock
     public enum CaptionStyle { Default, Standard, VisualStudio2005, Office2007 }
     public enum WindowStyle { Standard, VisualStudio2005, VS2005Document, Office2007, Office2003 }
 
-    public class DockablePaneBase
+    public partial class DockablePaneBase
     {
         public DockablePaneBase() { Key = Guid.NewGuid(); }
         public Guid Key { get; set; }
@@ -22,7 +22,7 @@ namespace Infragistics.Win.UltraWinDock
         internal UltraDockManager Manager;
     }
 
-    public class DockablePanesCollection : List<DockablePaneBase>
+    public partial class DockablePanesCollection : List<DockablePaneBase>
     {
         public new void AddRange(IEnumerable<DockablePaneBase> panes) { base.AddRange(panes); }
     }

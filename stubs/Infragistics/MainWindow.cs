@@ -17,10 +17,15 @@ namespace Infragistics.Win
         public TextTrimming TextTrimming { get; set; }
     }
 
+    public class ValueListItemsCollection : List<ValueListItem>
+    {
+        public new int Add(ValueListItem item) { base.Add(item); return Count - 1; }
+    }
+
     /// <summary>The items a combo or list shows, with the one selected.</summary>
     public class ValueList
     {
-        public List<ValueListItem> ValueListItems { get; } = new List<ValueListItem>();
+        public ValueListItemsCollection ValueListItems { get; } = new ValueListItemsCollection();
         public int SelectedIndex { get; set; } = -1;
     }
 }
@@ -233,11 +238,26 @@ namespace Infragistics.Win.UltraWinDock
     public class DockablePaneSettings
     {
         public DefaultableBoolean AllowClose { get; set; }
+        public Appearance Appearance { get; set; }
+    }
+
+    public partial class DockablePaneBase
+    {
+        /// <summary>A key given as text (panes the program adds by name).</summary>
+        internal string TextKey;
+    }
+
+    public partial class DockablePanesCollection
+    {
+        public new int Add(DockablePaneBase pane) { base.Add(pane); return Count - 1; }
+        public void Insert(DockablePaneBase pane, int index) { base.Insert(Math.Min(Math.Max(index, 0), Count), pane); }
+        public int IndexOf(string key) { return FindIndex(p => p.TextKey == key); }
     }
 
     public partial class DockableControlPane
     {
         public DockableControlPane(Control control) { Control = control; }
+        public DockableControlPane(string key, string text, Control control) { TextKey = key; Text = text; Control = control; }
         public DockablePaneSettings Settings { get; } = new DockablePaneSettings();
         /// <summary>Shows the pane and gives its control the focus.</summary>
         public void Activate() { Show(); Control?.Focus(); }
@@ -260,5 +280,50 @@ namespace Infragistics.Win.UltraWinTabbedMdi
         public UIElementBorderStyle SplitterBorderStyle { get; set; }
         public int SplitterWidth { get; set; }
         public event EventHandler TabGroupActivated;
+    }
+}
+
+namespace Infragistics.Win.UltraWinToolTip
+{
+    /// <summary>The tool tip one control shows: text, title and image.</summary>
+    public class UltraToolTipInfo
+    {
+        public string ToolTipText { get; set; }
+        public string ToolTipTextFormatted { get; set; }
+        public string ToolTipTitle { get; set; }
+        public ToolTipImage ToolTipImage { get; set; }
+        public Appearance Appearance { get; } = new Appearance();
+        public DefaultableBoolean Enabled { get; set; }
+    }
+
+    public partial class UltraToolTipManager
+    {
+        private readonly Dictionary<Control, UltraToolTipInfo> infos = new Dictionary<Control, UltraToolTipInfo>();
+        private Control shownOn;
+
+        public UltraToolTipInfo GetUltraToolTip(Control control)
+        {
+            UltraToolTipInfo info;
+            if (!infos.TryGetValue(control, out info)) infos[control] = info = new UltraToolTipInfo();
+            return info;
+        }
+
+        /// <summary>Shows the control's tool tip (title and text) at the mouse, unless it is switched off.</summary>
+        public void ShowToolTip(Control control)
+        {
+            var info = GetUltraToolTip(control);
+            if (info.Enabled == DefaultableBoolean.False) return;
+            HideToolTip();
+            tip.ToolTipTitle = info.ToolTipTitle ?? "";
+            var at = control.PointToClient(Cursor.Position);
+            tip.Show(info.ToolTipText ?? "", control, at.X + 16, at.Y + 16);
+            shownOn = control;
+        }
+
+        public void HideToolTip()
+        {
+            if (shownOn != null) tip.Hide(shownOn);
+            shownOn = null;
+        }
     }
 }

@@ -74,7 +74,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 namespace Infragistics.Win.UltraWinToolTip
 {
     /// <summary>Tool tips for the controls of one container, shown with a Windows Forms tool tip.</summary>
-    public class UltraToolTipManager : Component
+    public partial class UltraToolTipManager : Component
     {
         private readonly ToolTip tip = new ToolTip();
         public UltraToolTipManager() { }
