@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using System.ComponentModel;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Cinera;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Model;

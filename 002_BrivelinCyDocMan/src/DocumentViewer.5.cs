@@ -13,8 +13,6 @@ using Infragistics.Win;
 using Brivelin.CyCore;
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Model;
-using Brivelin.CyGUI.Dialogs;
-using Brivelin.CyCore.Commands;
 using Brivelin.PrilaZo;
 
 using Application = Brivelin.CyCore.Application;

@@ -10,8 +10,6 @@ using Brivelin.PrilaZo;
 
 namespace Brivelin.CyDocMan
 {
-    [ToolboxItem(true)]
-    
     public partial class DocumentViewer : UserControl, ISupportInitialize
     {
         /// <summary>
@@ -24,13 +22,13 @@ namespace Brivelin.CyDocMan
             {
                 // Shows only when both are Show. Either one being Deactivate wins. Otherwise n
                 // keeps the value it had before.
-                if (ToolBarSettings.WindowsBar.new2DView == eToolBarSetting.Show && ToolBarSettings.WindowsBar.new3DView == eToolBarSetting.Show)
+                if (ToolBarSettings.WindowsBar.new2DView == eToolBarSetting.visible && ToolBarSettings.WindowsBar.new3DView == eToolBarSetting.visible)
                 {
-                    n = eToolBarSetting.Show;
+                    n = eToolBarSetting.visible;
                 }
-                else if (ToolBarSettings.WindowsBar.new2DView == eToolBarSetting.Deactivate || ToolBarSettings.WindowsBar.new3DView == eToolBarSetting.Deactivate)
+                else if (ToolBarSettings.WindowsBar.new2DView == eToolBarSetting.Disable || ToolBarSettings.WindowsBar.new3DView == eToolBarSetting.Disable)
                 {
-                    n = eToolBarSetting.Deactivate;
+                    n = eToolBarSetting.Disable;
                 }
                 // Looks the tool up by key, so the key must match the tool defined in toolbar
                 // manager c.
@@ -38,7 +36,7 @@ namespace Brivelin.CyDocMan
             }
             catch (Exception ex)
             {
-                Logging.Log(null, ex.StackTrace, LoggingType.DebugError);
+                Logging.Log(null, ex.StackTrace, LoggingType.Error);
             }
         }
 
@@ -57,14 +55,14 @@ namespace Brivelin.CyDocMan
                 if (tool.SharedProps != null)
                 {
                     // If we should show the command we set the visible property to 'true'
-                    if (setting != eToolBarSetting.Hide)
+                    if (setting != eToolBarSetting.invisible)
                     {
                         // Deactivate still shows the command. Only the No cursor marks it, and
                         // CheckTBarCommandAccesibility tests for that cursor.
                         tool.SharedProps.Visible = true;
 
                         // Mark the command as not functional with the 'No' cursor
-                        if (setting == eToolBarSetting.Deactivate)
+                        if (setting == eToolBarSetting.Disable)
                         {
                             ((Infragistics.Win.UltraWinToolbars.ToolPropsBase)tool.SharedProps).AppearancesSmall.Appearance.Cursor = System.Windows.Forms.Cursors.No;
                         }
@@ -80,7 +78,7 @@ namespace Brivelin.CyDocMan
             }
             catch (Exception ex)
             {
-                Logging.Log(null, ex.StackTrace, LoggingType.DebugError);
+                Logging.Log(null, ex.StackTrace, LoggingType.Error);
                 return false;
             }
         }
@@ -106,7 +104,7 @@ namespace Brivelin.CyDocMan
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.DebugError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 // On any failure the command is treated as available.
                 return false;
             }
