@@ -156,8 +156,13 @@ namespace Brivelin.CyApp
 			// undo and redo lists, shown in the drop-downs of the undo and redo tools
 			InitializeUndoRedoList(this.mGroupBox1, this.mListBox1, this.mTextBox1);
 			InitializeUndoRedoList(this.mGroupBox2, this.mListBox2, this.mTextBox2);
+			// opening a list preselects its first row; leaving it drops the selection
+			this.mGroupBox1.VisibleChanged += new EventHandler(this.OnTabGroupActivate);
+			this.mListBox1.Leave += new EventHandler(this.OnTabGroupDeactivate);
 			this.mListBox1.MouseDown += new MouseEventHandler(this.OnMouseDown);
 			this.mListBox1.MouseMove += new MouseEventHandler(this.OnMouseMove);
+			this.mGroupBox2.VisibleChanged += new EventHandler(this.WaveWindowList_ValueChanged);
+			this.mListBox2.Leave += new EventHandler(this.WaveWindowList_Leave);
 			this.mListBox2.MouseUp += new MouseEventHandler(this.WaveWindowList_MouseUp);
 			this.mListBox2.MouseMove += new MouseEventHandler(this.WaveWindowList_MouseMove);
 
@@ -307,7 +312,6 @@ namespace Brivelin.CyApp
 			// tabbed MDI (off until its tool is checked)
 			this.mTabbedMdiManager.MdiParent = this;
 			this.mTabbedMdiManager.Enabled = false;
-			this.mTabbedMdiManager.TabGroupActivated += new EventHandler(this.OnTabGroupActivate);
 
 			// status bar
 			this.mStatusBar.Dock = DockStyle.Bottom;

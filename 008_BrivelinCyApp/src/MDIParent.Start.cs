@@ -76,8 +76,18 @@ namespace Brivelin.CyApp
 				ey(e.Tool, MouseButtons.Left);
 		}
 
-		// The click chain's handlers that no file holds: they take no click, so it goes on.
-		private bool ez(ToolBase tool, MouseButtons button) { return false; }
+		/// <summary>
+		/// First of the chain: a tool marked as not available shows its message and does nothing
+		/// more.
+		/// </summary>
+		private bool ez(ToolBase tool, MouseButtons button)
+		{
+			return HandleFunctionNotAvailable(tool, button);
+		}
+
+		// The click chain's handlers that no file of this version holds (MDIParent.7.cs's
+		// _bypass_this* are of another version, on fields no file declares): they take no click,
+		// so it goes on.
 		private bool ex(ToolBase tool, MouseButtons button) { return false; }
 		private bool ew(ToolBase tool, MouseButtons button) { return false; }
 		private bool fa(ToolBase tool) { return false; }

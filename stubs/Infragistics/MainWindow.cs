@@ -279,7 +279,6 @@ namespace Infragistics.Win.UltraWinTabbedMdi
     {
         public UIElementBorderStyle SplitterBorderStyle { get; set; }
         public int SplitterWidth { get; set; }
-        public event EventHandler TabGroupActivated;
     }
 }
 
