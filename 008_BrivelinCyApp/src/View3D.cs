@@ -8,6 +8,7 @@ using Brivelin.PrilaZo.Win32;
 using Brivelin.CyCore;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
+using Application = Brivelin.CyCore.Application;
 
 namespace Brivelin.CyApp
 {

@@ -15,6 +15,7 @@ namespace Infragistics.Win
     public partial class Appearance
     {
         public TextTrimming TextTrimming { get; set; }
+        public System.Windows.Forms.Cursor Cursor { get; set; }
     }
 
     public class ValueListItemsCollection : List<ValueListItem>

@@ -22,6 +22,11 @@ namespace Brivelin.CyGUI.Base
         TitleBar           = 0x800,
         ShowInitially      = 0x1000,
         AutoInitialize     = 0x2000,
-        IsNonModalDialog   = 0x4000
+        IsNonModalDialog   = 0x4000,
+        // Named by the main program's views (008).
+        DisableUseGuidForStorage = 0x8000,
+        ShowMessageForGuid = 0x10000,
+        Modal              = 0x20000,
+        Snap               = 0x40000
     };
 }

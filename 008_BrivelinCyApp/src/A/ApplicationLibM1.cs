@@ -627,7 +627,7 @@ namespace Brivelin.CyApp
 
 			this.SetViewMap(viewMap);
 
-			string viewName = this.ResourceHelper.GetString("Name");
+			string viewName = ResourceHelper.GetString("Name");
 			this.Text = this.Document.DocumentName + Document.docNameViewNameSeperator + viewName;
 
 		}
