@@ -361,7 +361,7 @@ namespace Brivelin.CyApp
 				{
 					// A null result from ToolbarCreateNormalMenutool skips that entry, and the
 					// remaining entries are still added.
-					ToolBase entry = this.ToolbarCreateNormalMenutool( menuEntry, entryImages, menuContainer.ToolList );
+					ToolBase entry = this._GetNewTool( menuEntry, entryImages, menuContainer.ToolList );
 					if (entry != null)
 					{
 						popup.Tools.AddTool(entry.Key);
@@ -526,7 +526,7 @@ namespace Brivelin.CyApp
 			{
 				child = new View2D(this, document, viewman2d);
 				
-				BasePropertiesCollList collList2d = new BasePropertiesCollList(null, (int)TBaseObjectType.eVIEW2D);
+				BasePropertiesCollList collList2d = new BasePropertiesCollList(null, 1);
 				
 				// Section views are flagged both in the constructor argument and, further down,
 				// through SectionView.
@@ -535,9 +535,9 @@ namespace Brivelin.CyApp
 				properties2d.Scale = viewman2d.Scale;
 				// Each representation flag is tested with a mask, so a view manager with Exact and
 				// Contour set enables both options independently.
-				properties2d.Exact3DObjects = (viewman2d.RepresentationFlags & RepresentationFlags.RepresentationExact) == RepresentationFlags.RepresentationExact;
-				properties2d.Contour3DObjects = (viewman2d.RepresentationFlags & RepresentationFlags.RepresentationContour) == RepresentationFlags.RepresentationContour;
-				properties2d.SectionHiddenLine = (viewman2d.RepresentationFlags & RepresentationFlags.RepresentationSectionoutline) == RepresentationFlags.RepresentationSectionoutline;
+				properties2d.Exact3DObjects = (viewman2d.RepresentationFlags & ViewMan2D.Representation2D.MeshObjectsExact) == ViewMan2D.Representation2D.MeshObjectsExact;
+				properties2d.Contour3DObjects = (viewman2d.RepresentationFlags & ViewMan2D.Representation2D.MeshObjectsContour) == ViewMan2D.Representation2D.MeshObjectsContour;
+				properties2d.SectionHiddenLine = (viewman2d.RepresentationFlags & ViewMan2D.Representation2D.HiddenLineSection) == ViewMan2D.Representation2D.HiddenLineSection;
 
 				ViewManSection viewmansection = viewman2d as ViewManSection;
 				if (viewmansection != null)
@@ -564,7 +564,7 @@ namespace Brivelin.CyApp
 					child = new View3D(this, document, viewMan as ViewMan3D);
 				}
 				
-				BasePropertiesCollList collList3d = new BasePropertiesCollList(null, (int)TBaseObjectType.eVIEW3D);
+				BasePropertiesCollList collList3d = new BasePropertiesCollList(null, 1);
 				
 				View3DProperties properties3d = new View3DProperties();
 				properties3d.ObjectName = child.GetViewTitle();
@@ -711,7 +711,7 @@ namespace Brivelin.CyApp
 				BFoil actFoil = document.FindBaseObjectByGuid(activeFoilGuid) as BFoil;
 				if (actFoil == null)
 				{
-					foreach (BBaseObject obj in document.DocumentGroup.BaseObjectList)
+					foreach (BaseObject obj in document.DocumentGroup.BaseObjectList)
 					{
 						BFoil foil = obj as BFoil;
 						if (foil != null)

@@ -298,7 +298,7 @@ namespace Brivelin.CyApp
 			tb = bx.Tools.AddTool( currentTool.Key );
 			if( toolsEntry.ToolBarSetting == eToolBarSetting.invisible )
 			{
-				MainToolbarsCommands.SetToolbarVisiblity( toolsEntry.ToolID.ToString(), toolsEntry.ToolBarSetting, MainToolbarsManager.Tools );
+				A.ToolBarSettingsApplier.ApplySetting( toolsEntry.ToolID.ToString(), toolsEntry.ToolBarSetting, MainToolbarsManager.Tools );
 			}
 			// The instance on the toolbar starts hidden; it is shown later when the owning
 			// category becomes active.
@@ -360,11 +360,11 @@ namespace Brivelin.CyApp
 		/// </summary>
 		private void _DoDocumentRelatedEnableOrDisable( bool enableOrDisable )
 		{
-			foreach( EB container in be )
+			foreach( MenuBarData container in be )
 			{
 				if( container != null )
 				{
-					foreach( KeyValuePair<ToolBase, MenuEntry> kvp in container.eu )
+					foreach( KeyValuePair<ToolBase, MenuEntry> kvp in container.ToolList )
 					{
 						ToolBase tb = kvp.Key;
 						MenuEntry me = kvp.Value;
@@ -389,7 +389,7 @@ namespace Brivelin.CyApp
 		/// nested ones, is recorded in the container so enabling can later reach it.
 		/// Document-related tools start disabled when no document is open.
 		/// </summary>
-		private ToolBase _GetNewTool( MenuEntry entry, ImageList imageList, IB container )
+		private ToolBase _GetNewTool( MenuEntry entry, ImageList imageList, List<KeyValuePair<ToolBase, MenuEntry>> container )
 		{
 			if( entry == null )
 				return null;
@@ -525,7 +525,7 @@ namespace Brivelin.CyApp
 					ToolBase tb = bz.Tools.AddTool( currentHowTool.Key );
 					if( toolsEntry.ToolBarSetting == eToolBarSetting.invisible )
 					{
-						MainToolbarsCommands.SetToolbarVisiblity( toolsEntry.ToolID.ToString(), toolsEntry.ToolBarSetting, MainToolbarsManager.Tools );
+						A.ToolBarSettingsApplier.ApplySetting( toolsEntry.ToolID.ToString(), toolsEntry.ToolBarSetting, MainToolbarsManager.Tools );
 					}
 
 					if( tb != null )
