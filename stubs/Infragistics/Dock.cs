@@ -56,9 +56,9 @@ namespace Infragistics.Win.UltraWinDock
         internal Panel Host;
     }
 
-    public class DockAreasCollection : List<DockAreaPane>
+    public partial class DockAreasCollection : List<DockAreaPane>
     {
-        public new void AddRange(IEnumerable<DockAreaPane> areas) { base.AddRange(areas); }
+        public new void AddRange(IEnumerable<DockAreaPane> areas) { foreach (var a in areas) Add(a); }
     }
 
     public class ControlPanesCollection : List<DockableControlPane>
@@ -69,9 +69,9 @@ namespace Infragistics.Win.UltraWinDock
     public partial class UltraDockManager : Component, ISupportInitialize
     {
         private bool visible = true, initializing;
-        public UltraDockManager() { }
-        public UltraDockManager(IContainer container) { container?.Add(this); }
-        public DockAreasCollection DockAreas { get; } = new DockAreasCollection();
+        public UltraDockManager() { DockAreas = new DockAreasCollection { Manager = this }; }
+        public UltraDockManager(IContainer container) : this() { container?.Add(this); }
+        public DockAreasCollection DockAreas { get; }
         public ControlPanesCollection ControlPanes
         {
             get

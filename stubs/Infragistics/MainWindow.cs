@@ -250,9 +250,17 @@ namespace Infragistics.Win.UltraWinDock
 
     public partial class DockablePanesCollection
     {
-        public new int Add(DockablePaneBase pane) { base.Add(pane); return Count - 1; }
-        public void Insert(DockablePaneBase pane, int index) { base.Insert(Math.Min(Math.Max(index, 0), Count), pane); }
+        internal DockAreaPane Owner;
+        public new int Add(DockablePaneBase pane) { base.Add(pane); Owner?.Manager?.Layout(); return Count - 1; }
+        public void Insert(DockablePaneBase pane, int index) { base.Insert(Math.Min(Math.Max(index, 0), Count), pane); Owner?.Manager?.Layout(); }
         public int IndexOf(string key) { return FindIndex(p => p.TextKey == key); }
+    }
+
+    /// <summary>Areas added to a manager lay their panes out there, also panes added later.</summary>
+    public partial class DockAreasCollection
+    {
+        internal UltraDockManager Manager;
+        public new void Add(DockAreaPane area) { area.Manager = Manager; area.Panes.Owner = area; base.Add(area); Manager?.Layout(); }
     }
 
     public partial class DockableControlPane
