@@ -670,7 +670,7 @@ namespace Brivelin.CyApp
                 }
                 UltraToolbar toolbar = null;
 
-                if (toolBar == ApplicationToolbars.MainToolBar)
+                if (toolBar == ApplicationToolbars.Standard)
                 {
                     toolbar = MainToolbarsManager.Toolbars[MyResources.GetString("MDIParentForm_MainMDI_Construct_Toolbar5")];
                 }
@@ -690,15 +690,15 @@ namespace Brivelin.CyApp
 
                 ToolBase tool = null;
                 Infragistics.Win.Appearance newAppearance = new Infragistics.Win.Appearance();
-                if (toolDescriptor.ToolType == ToolsData.TypeOfTool.CheckTool)
+                if (toolDescriptor.ToolType == ToolsData.TypeOfTool.CheckButton)
                 {
                     tool = new StateButtonTool(toolDescriptor.ToolID.ToString());
                 }
-                else if (toolDescriptor.ToolType == ToolsData.TypeOfTool.NormalTool)
+                else if (toolDescriptor.ToolType == ToolsData.TypeOfTool.PushButton)
                 {
                     tool = new ButtonTool(toolDescriptor.ToolID.ToString());
                 }
-                else if (toolDescriptor.ToolType == ToolsData.TypeOfTool.DropDownTool)
+                else if (toolDescriptor.ToolType == ToolsData.TypeOfTool.PopupButton)
                 {
                     tool = new PopupMenuTool(toolDescriptor.ToolID.ToString());
                 }
@@ -711,7 +711,7 @@ namespace Brivelin.CyApp
             }
             catch (Exception ex)
             {
-                Logging.Log((object)this, MyResources.GetString("MDIParent_ToolbarAddTool_Exception"), ex, LoggingType.Debugging);
+                Logging.Log((object)this, MyResources.GetString("MDIParent_ToolbarAddTool_Exception"), ex, LoggingType.Debug);
             }
             finally
             {
