@@ -55,14 +55,14 @@ namespace Brivelin.CyApp
 
 			try
 			{
-				PopupMenuTool culturesMenu = MainToolbarsManager.Tools["PopupCultures"] as PopupMenuTool;
+				PopupMenuTool culturesMenu = MainToolbarsManager.Tools[A.MR.L(4660)] as PopupMenuTool;
 				if( culturesMenu != null )
 				{
 					// add localized product path to search (i.e. .../Culture_en-US)
 					string selectedCultureName = "en-US";
 					// The stored registry value wins; "en-US" is only the fallback when nothing
 					// has been saved.
-					selectedCultureName = RegistryAccess.GetStringRegistryValue( "PopupCultures", selectedCultureName );
+					selectedCultureName = RegistryAccess.GetStringRegistryValue( A.MR.L(4660), selectedCultureName );
 
 					CultureInfo[] ci = CultureInfo.GetCultures( CultureTypes.SpecificCultures );
 

@@ -73,10 +73,10 @@ namespace Brivelin.CyApp
                 {
                     this.m_popupMenuTool.SharedProps.AppearancesSmall.Appearance.Image = _tool.SharedProps.AppearancesSmall.Appearance.Image;
                     this.m_popupMenuTool.SharedProps.Caption = _tool.SharedProps.Caption;
-                    ToolsDataList _handlers = null;
+                    List<KeyValuePair<ToolBase, ToolsData>> _handlers = null;
                     // Lookups compare tool keys, not references, so a tool instance other than the
                     // one stored as the dictionary key still matches.
-                    foreach (KeyValuePair<ToolBase, ToolsDataList> _pair in this._toolsHandlers)
+                    foreach (KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>> _pair in this._toolsHandlers)
                     {
                         if (_pair.Key.Key == _tool.Key)
                         {
@@ -114,8 +114,8 @@ namespace Brivelin.CyApp
                 }
             }
             if (_checkedTool == null) return true;
-            ToolsDataList _checkedHandlers = null;
-            foreach (KeyValuePair<ToolBase, ToolsDataList> _pair in this._toolsHandlers)
+            List<KeyValuePair<ToolBase, ToolsData>> _checkedHandlers = null;
+            foreach (KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>> _pair in this._toolsHandlers)
             {
                 if (_pair.Key.Key == _checkedTool.Key)
                 {

@@ -122,6 +122,19 @@ namespace Brivelin.CyApp
 		private string bc { get { return mEditedDocumentAuxFilename; } set { mEditedDocumentAuxFilename = value; } }
 		private Brivelin.CyCore.Printing.PrintDocument bk { get { return mPrintDocument; } }
 
+		// The names MDIParent.7.cs's click handlers use: the category chooser, the tools toolbar,
+		// the plug-in menus toolbar, and the plug-in entries they look up (filled by no file).
+		private PopupMenuTool m_popupMenuTool { get { return ce; } }
+		private UltraToolbar m_ultraToolbarTools { get { return bx; } }
+		private UltraToolbar m_ultraToolbarMenus { get { return cc; } }
+		private readonly List<KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>>> _toolsHandlers = new List<KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>>>();
+		private readonly List<FormExecutionV1> _menuEntryHandlers = new List<FormExecutionV1>();
+		private readonly Dictionary<string, ToolsData> _toolsEntriesByToolID = new Dictionary<string, ToolsData>();
+		private Brivelin.CyCore.Collections.StringObjectDictionary m_contextMenus;
+		private Brivelin.CyCore.Collections.StringObjectDictionary m_contextSelectMenus;
+		private Brivelin.CyCore.Collections.StringObjectDictionary m_pluginsMenus;
+		private Brivelin.CyCore.Collections.StringObjectDictionary m_pluginsToolButtons;
+
 		#endregion Fields the other parts name
 
 		#region Windows Form Designer generated code
@@ -226,8 +239,8 @@ namespace Brivelin.CyApp
 
 			// Extras: settings, visual settings, hatches, user configuration, language
 			PopupMenuTool extras = Popup(9604, this.bt);
-			PopupMenuTool cultures = new PopupMenuTool("PopupCultures");
-			cultures.SharedProps.Caption = ResourceHelper.GetString("PopupCultures");
+			PopupMenuTool cultures = new PopupMenuTool(A.MR.L(4660));
+			cultures.SharedProps.Caption = ResourceHelper.GetString(A.MR.L(4660));
 			this.MainToolbarsManager.Tools.Add(cultures);
 			Add(extras, Button(6119), Button(9579), Button(9623), Button(6239), Button(9654), cultures);
 

@@ -85,16 +85,26 @@ namespace Brivelin.CyApp
 			return HandleFunctionNotAvailable(tool, button);
 		}
 
-		// The click chain's handlers that no file of this version holds (MDIParent.7.cs's
-		// _bypass_this* are of another version, on fields no file declares): they take no click,
-		// so it goes on.
-		private bool ex(ToolBase tool, MouseButtons button) { return false; }
-		private bool ew(ToolBase tool, MouseButtons button) { return false; }
-		private bool fa(ToolBase tool) { return false; }
-		private bool L(StateButtonTool tool) { return false; }
-		private bool M(ToolBase tool) { return false; }
+		// The rest of the chain: MDIParent.7.cs's handlers (category menu, plug-in tools by id, the
+		// cultures menu, plug-in menu entries). The bookkeeping before and after a click (L, M) is
+		// in no file and does nothing.
+		private bool ex(ToolBase tool, MouseButtons button) { return _bypass_this(tool, button); }
+		private bool ew(ToolBase tool, MouseButtons button) { return _bypass_this10(tool, button); }
+		private bool L(StateButtonTool tool) { return _bypass_this2(tool); }
+		private bool M(ToolBase tool) { return _bypass_this0(tool); }
+		private bool fa(ToolBase tool) { return _bypass_this1(tool); }
 		private void L(ToolBase tool, MouseButtons button) { }
 		private void M(ToolBase tool, MouseButtons button) { }
+
+		private void InvokeToolHandler(object toolHandler, IView activeView, Guid toolGuid, CategoryToolsData categoryData, ToolsData toolData)
+		{
+			_ButtonToolClick(toolHandler, activeView, toolGuid, categoryData, toolData);
+		}
+
+		private void ShowToolMenu(ToolsData toolData, CategoryToolsData categoryData)
+		{
+			_ButtonToolClick(toolData, categoryData);
+		}
 
 		/// <summary>
 		/// The last of the chain: plug-in and category tools, whose keys are Guids.
