@@ -331,6 +331,12 @@ namespace Brivelin.CyApp
 			this.mStatusBar.Size = new Size(1000, 23);
 			CreateStatusPanels();
 
+			// the toolbars' dock areas along the edges
+			this._MDIParent_Toolbars_Dock_Area_Top = NewDockArea(DockedPosition.Top);
+			this._MDIParent_Toolbars_Dock_Area_Bottom = NewDockArea(DockedPosition.Bottom);
+			this._MDIParent_Toolbars_Dock_Area_Left = NewDockArea(DockedPosition.Left);
+			this._MDIParent_Toolbars_Dock_Area_Right = NewDockArea(DockedPosition.Right);
+
 			// form
 			this.AutoScaleMode = AutoScaleMode.Font;
 			this.ClientSize = new Size(1200, 850);
@@ -339,6 +345,10 @@ namespace Brivelin.CyApp
 			this.Name = "MDIParent";
 			this.StartPosition = FormStartPosition.WindowsDefaultBounds;
 			this.Controls.Add(this.mStatusBar);
+			this.Controls.Add(this._MDIParent_Toolbars_Dock_Area_Left);
+			this.Controls.Add(this._MDIParent_Toolbars_Dock_Area_Right);
+			this.Controls.Add(this._MDIParent_Toolbars_Dock_Area_Bottom);
+			this.Controls.Add(this._MDIParent_Toolbars_Dock_Area_Top);
 			this.Load += new EventHandler(this.HandleLoaded);
 			this.Layout += new LayoutEventHandler(this.MDIParent_Layout);
 			this.Closing += new CancelEventHandler(this.OnClosingMDIParent);
@@ -353,6 +363,14 @@ namespace Brivelin.CyApp
 		#endregion Windows Form Designer generated code
 
 		#region Helpers of InitializeComponent
+
+		private UltraToolbarsDockArea NewDockArea(DockedPosition position)
+		{
+			UltraToolbarsDockArea area = new UltraToolbarsDockArea();
+			area.DockedPosition = position;
+			area.ToolbarsManager = this.MainToolbarsManager;
+			return area;
+		}
 
 		private UltraToolbar NewToolbar(string key, int row)
 		{
