@@ -13,7 +13,7 @@ namespace Infragistics.Win.UltraWinDock
     public enum CaptionStyle { Default, Standard, VisualStudio2005, Office2007 }
     public enum WindowStyle { Standard, VisualStudio2005, VS2005Document, Office2007, Office2003 }
 
-    public class DockablePaneBase
+    public partial class DockablePaneBase
     {
         public DockablePaneBase() { Key = Guid.NewGuid(); }
         public Guid Key { get; set; }
@@ -22,12 +22,12 @@ namespace Infragistics.Win.UltraWinDock
         internal UltraDockManager Manager;
     }
 
-    public class DockablePanesCollection : List<DockablePaneBase>
+    public partial class DockablePanesCollection : List<DockablePaneBase>
     {
         public new void AddRange(IEnumerable<DockablePaneBase> panes) { base.AddRange(panes); }
     }
 
-    public class DockableControlPane : DockablePaneBase
+    public partial class DockableControlPane : DockablePaneBase
     {
         private bool closed;
         internal DockAreaPane Area;
@@ -56,9 +56,9 @@ namespace Infragistics.Win.UltraWinDock
         internal Panel Host;
     }
 
-    public class DockAreasCollection : List<DockAreaPane>
+    public partial class DockAreasCollection : List<DockAreaPane>
     {
-        public new void AddRange(IEnumerable<DockAreaPane> areas) { base.AddRange(areas); }
+        public new void AddRange(IEnumerable<DockAreaPane> areas) { foreach (var a in areas) Add(a); }
     }
 
     public class ControlPanesCollection : List<DockableControlPane>
@@ -66,12 +66,12 @@ namespace Infragistics.Win.UltraWinDock
         public DockableControlPane this[Control control] { get { return Find(p => p.Control == control); } }
     }
 
-    public class UltraDockManager : Component, ISupportInitialize
+    public partial class UltraDockManager : Component, ISupportInitialize
     {
         private bool visible = true, initializing;
-        public UltraDockManager() { }
-        public UltraDockManager(IContainer container) { container?.Add(this); }
-        public DockAreasCollection DockAreas { get; } = new DockAreasCollection();
+        public UltraDockManager() { DockAreas = new DockAreasCollection { Manager = this }; }
+        public UltraDockManager(IContainer container) : this() { container?.Add(this); }
+        public DockAreasCollection DockAreas { get; }
         public ControlPanesCollection ControlPanes
         {
             get

@@ -304,6 +304,7 @@ namespace Infragistics.Win
         public ValueList(int key) : this() { }
         public ValueListItemsCollection ValueListItems { get; }
         public ValueListSortStyle SortStyle { get; set; }
+        public int SelectedIndex { get; set; } = -1;
         public int DropDownListWidth { get; set; }
         public int MaxDropDownItems { get; set; }
     }
