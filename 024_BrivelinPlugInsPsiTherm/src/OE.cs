@@ -159,7 +159,7 @@ finally
 {props.CalcWithMultiTemp = previousCalcWithMultiTemp;props.CalcType = previousCalcType;}
 
 }public static bool L(PsiDetailProperties props){try{
-CyOpenFileDialog openFileDialog = new CyOpenFileDialog(CyFileType.Template);
+CyOpenFileDialog openFileDialog = new CyOpenFileDialog(CyFileType.ReportTemplate);
 openFileDialog.InitialFile = M(props);
 if (openFileDialog.ShowDialog() == DialogResult.OK)
 {
@@ -244,7 +244,7 @@ DialogResult errorResult = MessageBox.Show(ResourceHelper.GetString(TF.L(13767))
 }
 private static string GetTemplateDirectory(PsiDetailProperties props)
 {
-string directory = IOManager.IORegistry[CyFileType.Template].DefaultPaths[0].Path;
+string directory = IOManager.IORegistry[CyFileType.ReportTemplate].DefaultPaths[0].Path;
 string currentName = System.Windows.Forms.Application.CurrentCulture.Name;
 // The default culture uses the template root. Every other culture uses a subfolder named after the
 // culture, such as "pl-PL".

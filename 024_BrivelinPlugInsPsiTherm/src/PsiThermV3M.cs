@@ -536,7 +536,7 @@ namespace Brivelin.PlugIns.PsiTherm
                                 // proposed file name.
                                 if (sName.Length > 0)
                                 {
-                                    Brivelin.PrilaZo.IO.IORegister MyIOReg = Brivelin.PrilaZo.IO.IOManager.IORegistry[Brivelin.PrilaZo.IO.CyFileType.cftDocument];
+                                    Brivelin.PrilaZo.IO.IORegister MyIOReg = Brivelin.PrilaZo.IO.IOManager.IORegistry[Brivelin.PrilaZo.IO.CyFileType.Document];
                                     // The last used document path is preferred and the user path
                                     // is the fallback. If both are empty, no file name is set.
                                     string sPath = (!String.IsNullOrEmpty(MyIOReg.DefaultPaths.LastUsedPath)) ? MyIOReg.DefaultPaths.LastUsedPath : MyIOReg.DefaultPaths.UserPath;

@@ -21,6 +21,10 @@ namespace Brivelin.CyCore.PlugIn
 		/// SubMenuCategories values are this number times ten plus an offset, for example Help 70
 		/// gives PlugInHelp 710.
 		/// </summary>
-		Help		= 70			
+		Help		= 70,
+		Optimize	= 80,
+		Project		= 90,
+		New			= 100,
+		Extras		= 110
 	}
 }

@@ -30,6 +30,16 @@ namespace Brivelin.CyCore.PlugIn
 		/// <summary>
 		/// In the Help block: Help is 70, which gives 700 and up.
 		/// </summary>
-		PlugInHelp		         = 710
+		PlugInHelp		         = 710,
+		HelpManuals              = 720,
+		FilePlugIn               = 120,
+		HelpPlugIn               = PlugInHelp,
+		PsiThermUserdefSectionLibrary = 910,
+		New2                     = 1010,
+		ExtrasPlugIn             = 1110,
+		/// <summary>
+		/// Placed after the other entries of its menu.
+		/// </summary>
+		Last                     = int.MaxValue
 	}
 }

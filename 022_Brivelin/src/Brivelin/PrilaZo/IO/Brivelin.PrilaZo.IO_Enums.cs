@@ -26,6 +26,10 @@ namespace Brivelin.PrilaZo.IO
     USER_DATA,
     CYFILE_CAM,
     CYFILE_CYRR,
+    /// <summary>
+    /// Module symbol files (BB2); after the numbered run, so the registry finds it by its index.
+    /// </summary>
+    ModuleSymbol,
     Unknown = 0x62,
     Custom,
     Mesh,
