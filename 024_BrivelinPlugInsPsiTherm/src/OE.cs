@@ -1,5 +1,5 @@
 using System;using System.Collections.Generic;using System.Drawing;using System.IO;using System.Windows.Forms;using Brivelin.CyAEC;using Brivelin.CyCore;using Brivelin.CyCore.Collections;using Brivelin.CyCore.Graphics2D;using Brivelin.CyCore.Text;using Brivelin.CyCore.V2D;using Brivelin.CyGUI;using Brivelin.CyGUI.Drawing;using Brivelin.CyMath;using Brivelin.CyMath.Geo2D;using Brivelin.CyMath.Geo3D;using Brivelin.PrilaZo;using Brivelin.PrilaZo.IO;using Brivelin.PrilaZo.Win32;using Brivelin.PlugIns.PsiTherm.Elements;using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;using Brivelin.PlugIns.PsiTherm.Forms;using Brivelin.PlugIns.PsiTherm.Printout;using combit.ListLabel23;
-namespace Brivelin.PlugIns.PsiTherm{internal class OE{ 
+namespace Brivelin.PlugIns.PsiTherm.Forms.FuExport{internal class PsiExportController{ 
 public PsiThermMainCrtl ge;
 public ListLabel gf;
 private ProjectSiteAdressData siteAddress;
@@ -8,7 +8,7 @@ private PsiDetailElement detailElement;
 private YE logoInfo;
 private string licenceCompanyKey;
 private string licenceCompany;
-public OE(PsiThermMainCrtl mainControl)
+public PsiExportController(PsiThermMainCrtl mainControl)
 {
 logoInfo = new YE();
 licenceCompanyKey = TF.L(31352);
@@ -360,7 +360,7 @@ if (view==null)
 {
 return new List<PsiThermItem>();
 }
-List<PsiThermItem> items = OE.L(new List<GE>() { new GE(detail, view.View) }, detail.PsiProps
+List<PsiThermItem> items = PsiExportController.L(new List<GE>() { new GE(detail, view.View) }, detail.PsiProps
             );
 return items;
 }
@@ -378,11 +378,11 @@ foreach (GE entry in entries)
 {
 PsiDetailProperties entryProps = entry.L.PsiProps;
 PsiThermItem item = new PsiThermItem(entry.L, printProps, entry.ga);
-item.PictureBoundary = OE.L(entryProps.PictureBoundary, entry.ga);
-item.PictureGradient = OE.L(entryProps.PictureGradient, entry.ga);
-item.PictureHatched = OE.L(entryProps.PictureHatched, entry.ga);
-item.PictureIsotherm = OE.L(entryProps.PictureIsotherm, entry.ga);
-item.PictureHeatFlow = OE.L(entryProps.PictureHeatFlow, entry.ga);
+item.PictureBoundary = PsiExportController.L(entryProps.PictureBoundary, entry.ga);
+item.PictureGradient = PsiExportController.L(entryProps.PictureGradient, entry.ga);
+item.PictureHatched = PsiExportController.L(entryProps.PictureHatched, entry.ga);
+item.PictureIsotherm = PsiExportController.L(entryProps.PictureIsotherm, entry.ga);
+item.PictureHeatFlow = PsiExportController.L(entryProps.PictureHeatFlow, entry.ga);
 items.Add(item);
 }
 return items;
@@ -450,12 +450,12 @@ return null;
 // what the user had.
 PsiDetailProperties savedProps = (detail.PsiProps.Clone() as PsiDetailProperties);
 PsiPrintBoxElement printBox = PsiPrintBoxElement.Find(detail.Foil);
-BBox3 bounds = OE.L(viewMan, detail, savedProps, printBox
+BBox3 bounds = PsiExportController.L(viewMan, detail, savedProps, printBox
             );
 
 int pixelWidth, pixelHeight;
 DE renderer;
-OE.L(viewMap, viewMan, detail, printBox, bounds, out pixelWidth, out pixelHeight,
+PsiExportController.L(viewMap, viewMan, detail, printBox, bounds, out pixelWidth, out pixelHeight,
             out renderer
 );
 
@@ -657,12 +657,12 @@ return null;
 }
 PsiDetailProperties savedProps = (detail.PsiProps.Clone() as PsiDetailProperties);
 PsiPrintBoxElement printBox = PsiPrintBoxElement.Find(detail.Foil);
-BBox3 bounds = OE.L(viewMan, detail, savedProps, printBox
+BBox3 bounds = PsiExportController.L(viewMan, detail, savedProps, printBox
             );
 
 int pixelWidth, pixelHeight;
 DE renderer;
-OE.L(viewMap, viewMan, detail, printBox, bounds, out pixelWidth, out pixelHeight,
+PsiExportController.L(viewMap, viewMan, detail, printBox, bounds, out pixelWidth, out pixelHeight,
             out renderer
 );
 

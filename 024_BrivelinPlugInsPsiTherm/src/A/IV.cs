@@ -2,6 +2,7 @@ using System;
 using System.Windows.Forms;
 using System.Drawing;
 using Brivelin.PlugIns.PsiTherm;
+using Brivelin.PlugIns.PsiTherm.Forms.FuExport;
 using System.Resources;
 using Brivelin.PrilaZo;
 using Brivelin.CyCore;
@@ -12,7 +13,7 @@ namespace A{
 /// </summary>
 internal class IV : Form
 {
- private OE owner;
+ private PsiExportController owner;
  private System.ComponentModel.IContainer components;
  private PictureBox pictureTopLeft;
  private PictureBox pictureTopRight;
@@ -30,13 +31,13 @@ internal class IV : Form
  /// The owner must be set before Load fires, because FormLoad reads owner.ge. The parameterless
  /// constructor leaves it null.
  /// </summary>
- public IV(OE owner):this(){this.owner=owner;}
+ public IV(PsiExportController owner):this(){this.owner=owner;}
  /// <summary>
  /// Fills the four large boxes only. The seven side boxes are never assigned an image here.
  /// </summary>
- private void FormLoad(object sender, System.EventArgs e){IView view=owner.ge.TheViewRef;Bitmap bitmap=OE.L(CE.L,view);
- if(bitmap!=null)pictureTopLeft.Image=bitmap;if((bitmap=OE.L(CE.P,view))!=null)this.pictureTopRight.Image=bitmap;if((bitmap=OE.L(CE.M,view))!=null)this.pictureBottomLeft.Image=bitmap;
- if((bitmap=OE.L(CE.T,view))!=null)this.pictureBottomRight.Image=bitmap;}
+ private void FormLoad(object sender, System.EventArgs e){IView view=owner.ge.TheViewRef;Bitmap bitmap=PsiExportController.L(CE.L,view);
+ if(bitmap!=null)pictureTopLeft.Image=bitmap;if((bitmap=PsiExportController.L(CE.P,view))!=null)this.pictureTopRight.Image=bitmap;if((bitmap=PsiExportController.L(CE.M,view))!=null)this.pictureBottomLeft.Image=bitmap;
+ if((bitmap=PsiExportController.L(CE.T,view))!=null)this.pictureBottomRight.Image=bitmap;}
  protected override void Dispose( bool disposing ){if( disposing && components != null )components.Dispose();base.Dispose( disposing );}
  private void InitializeComponent(){this.pictureTopLeft = new PictureBox();this.pictureTopRight = new PictureBox();this.pictureBottomLeft = new PictureBox();this.pictureBottomRight = new PictureBox();
  this.pictureSide1 = new PictureBox();this.pictureSide2 = new PictureBox();this.pictureSide3 = new PictureBox();this.pictureSide4 = new PictureBox();

@@ -23,7 +23,6 @@ using Brivelin.PlugIns.PsiTherm.V2D;
 using Brivelin.PlugIns.PsiTherm.GUI;
 using Brivelin.PlugIns.PsiTherm.GUI.ObjVis;
 using Brivelin.Controls.Glaserdiagramm;
-using combit.ListLabel;
 using AECPlus;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements
