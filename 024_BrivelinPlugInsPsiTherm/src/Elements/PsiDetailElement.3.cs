@@ -22,7 +22,6 @@ using Brivelin.PlugIns.PsiTherm.Properties;
 using Brivelin.PlugIns.PsiTherm.V2D;
 using Brivelin.PlugIns.PsiTherm.GUI;
 using Brivelin.PlugIns.PsiTherm.GUI.ObjVis;
-using Brivelin.Controls.Glaserdiagramm;
 using AECPlus;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements
