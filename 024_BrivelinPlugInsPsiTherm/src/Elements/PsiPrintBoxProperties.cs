@@ -137,7 +137,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 		{
 			try
 			{
-				CyUtil.Configuration.CyConfigCategory confCategory = eventArgs.ConfigCategory;
+				Brivelin.PrilaZo.Configuration.CyConfigCategory confCategory = eventArgs.ConfigCategory;
 				
 				return false;
 			}

@@ -430,7 +430,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             }
             catch (Exception ex)
             {
-                CyUtil.Logging.Log(this, ex.StackTrace, CyUtil.LoggingType.Error);
+                Brivelin.PrilaZo.Logging.Log(this, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
             }
             return UpdateDialogDataResult.None;
         }
@@ -485,7 +485,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             }
             catch (Exception ex)
             {
-                CyUtil.Logging.Log(this, ex.StackTrace, CyUtil.LoggingType.Error);
+                Brivelin.PrilaZo.Logging.Log(this, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
             }
         }
 

@@ -53,7 +53,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
             }
             catch (Exception eX)
             {
-                CyUtil.Logging.Log(this, eX.StackTrace, CyUtil.LoggingType.ERROR);
+                Brivelin.PrilaZo.Logging.Log(this, eX.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
                 return CyGUI.Base.UpdateDialogDataResult.FAILURE;
             }
         }

@@ -30,7 +30,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
     using CyCore.Application;
     using CyGUI.Base;
     using PlugIns.PsiTherm.Elements.BoundaryLegend;
-    using CyUtil;
+    using Brivelin.PrilaZo;
     using Brivelin.CyCore.Cursors;
     using Application = Brivelin.CyCore.Application.Application;
 

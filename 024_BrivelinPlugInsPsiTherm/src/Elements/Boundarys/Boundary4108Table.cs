@@ -630,7 +630,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
 		{
 			try
 			{
-				CyUtil.Configuration.CyConfigCategory category = eventArgs.ConfigCategory;
+				Brivelin.PrilaZo.Configuration.CyConfigCategory category = eventArgs.ConfigCategory;
 				if (category != null)
 				{
 					category.ReadEntry("WithNumber", ref this.withNumber);
@@ -653,7 +653,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
 		{
 			try
 			{
-				CyUtil.Configuration.CyConfigCategory category = eventArgs.ConfigCategory;
+				Brivelin.PrilaZo.Configuration.CyConfigCategory category = eventArgs.ConfigCategory;
 				if (category != null)
 				{
 					category.WriteEntry("WithNumber", this.withNumber);

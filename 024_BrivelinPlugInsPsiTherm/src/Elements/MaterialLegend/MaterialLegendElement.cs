@@ -28,7 +28,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
     using CyAEC.Construction.Collections;
     using CyAEC.Data;
     using CyAEC.Elements;
-    using CyUtil;
+    using Brivelin.PrilaZo;
 
     using Brivelin.AECPlus.Constructions;
     using Brivelin.AECPlus.Constructions.Collections;

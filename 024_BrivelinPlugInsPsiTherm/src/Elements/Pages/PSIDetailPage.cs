@@ -6,7 +6,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
 	using System.Drawing;
 
 	using CyCore;
-	using CyUtil;
+	using Brivelin.PrilaZo;
 	using CyMath;
 	using CyMath.Collections;
 	using CyMath.Geo3D;

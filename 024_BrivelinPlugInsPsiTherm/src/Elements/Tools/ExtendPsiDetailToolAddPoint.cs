@@ -396,13 +396,13 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 
 			}
 
-			catch (CyUtil.BaseException)
+			catch (Brivelin.PrilaZo.BaseException)
 			{}
 			catch (Exception ex)
 			{
 				// Base exceptions are swallowed silently; anything else is logged, and the tool
 				// then returns whatever result it already had.
-				CyUtil.Logging.Log(this, "ErrorXCouldNotDoTan", ex, CyUtil.LoggingType.Error);
+				Brivelin.PrilaZo.Logging.Log(this, "ErrorXCouldNotDoTan", ex, Brivelin.PrilaZo.LoggingType.Error);
 			}
     
 			return retVal;

@@ -498,7 +498,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                }
             }
          }
-         catch (CyUtil.BaseException e)
+         catch (Brivelin.PrilaZo.BaseException e)
          {
          }
          catch (Exception e)

@@ -244,7 +244,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 			}
 			catch (Exception ex)
 			{
-				CyUtil.Logging.Log(this, ex.StackTrace, CyUtil.LoggingType.Error);
+				Brivelin.PrilaZo.Logging.Log(this, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
 				// On any error the partial input is discarded and the tool is cancelled.
 				Reset();
 				return Result.Cancel;

@@ -451,7 +451,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 			}
 			catch (Exception ex)
 			{
-                CyUtil.Logging.Log(this, "LMG_OBJECT_FAILED_TO_BE_CREATED", ex, CyUtil.LoggingType.Error);
+                Brivelin.PrilaZo.Logging.Log(this, "LMG_OBJECT_FAILED_TO_BE_CREATED", ex, Brivelin.PrilaZo.LoggingType.Error);
 				document.DocUndoManager.CloseEntry();
 				return;
 			}
