@@ -7,7 +7,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Win32;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Triple;
 using Brivelin.CyCore.Licensing;
 using Brivelin.PlugIns.PsiTherm.Resources;
 using Brivelin.PrilaZo.IO;

@@ -6,9 +6,6 @@ using Brivelin.CyCore;
 using Brivelin.CyGUI.Base;
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
-using Brivelin.PlugIns.PsiTherm.Elements.Layers;
-using Brivelin.PlugIns.PsiTherm.Elements.MaterialTypes;
-using Brivelin.PlugIns.PsiTherm.Elements.BCTypes;
 using Brivelin.PlugIns.PsiTherm.L2DMatrix;
 
 namespace Brivelin.PlugIns.PsiTherm

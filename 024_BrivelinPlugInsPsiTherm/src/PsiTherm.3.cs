@@ -24,14 +24,9 @@ using Brivelin.PrilaZo.Win32;
 
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
-using Brivelin.PlugIns.PsiTherm.Elements.Curves;
 using Brivelin.PlugIns.PsiTherm.Elements.Pages;
-using Brivelin.PlugIns.PsiTherm.Elements.Patterns;
-using Brivelin.PlugIns.PsiTherm.Elements.Symbols;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
-using Brivelin.PlugIns.PsiTherm.FEMImport;
 using Brivelin.PlugIns.PsiTherm.Forms;
-using Brivelin.PlugIns.PsiTherm.Images;
 using Brivelin.PlugIns.PsiTherm.Resources;
 
 using CyApplication = Brivelin.CyCore.Application;

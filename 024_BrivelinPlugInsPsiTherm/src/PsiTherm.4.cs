@@ -7,27 +7,15 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Elements.Drawings;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Guides;
-using Brivelin.CyCore.Collections.Graphpoints;
-using Brivelin.CyCore.Collections.Graphsegments;
-using Brivelin.CyCore.Graphpoints;
-using Brivelin.CyCore.Graphsegments;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.PlugIn;
-using Brivelin.CyCore.PropertyEditors;
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.WinRegistry;
 using Brivelin.CyCore.Licensing;
 using Brivelin.DalraVel;
-using Brivelin.CyGUI.Dialog;
-using Brivelin.PsiCalc.Module;
-using Brivelin.PsiCalc.Module.Plugin;
 
-using Brivelin.nPsiTherm.Plugin;
 using Brivelin.PlugIns.PsiTherm.Elements;
-using Brivelin.PlugIns.PsiTherm.Elements.Modul;
 
 namespace Brivelin.PlugIns.PsiTherm
 {

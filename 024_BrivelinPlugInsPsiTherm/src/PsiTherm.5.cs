@@ -6,12 +6,10 @@ using Brivelin.DalraVel;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Licensing;
-using Brivelin.CyGUI.Dialogs;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.CyAEC;
 using DraraLio;
-using DraraLio.FemUtils;
 using DraraLio.FVM;
 
 using Brivelin.PlugIns.PsiTherm.Elements;

@@ -7,18 +7,11 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.PlugIn;
 
 using Brivelin.CyMath;
-using Brivelin.CyCore.Launcher;
 using Brivelin.CyCore.Licensing;
-using Brivelin.CyCore.DB;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.DragDrop;
-using Brivelin.CyCore.Loader.DXF;
-using Brivelin.CyCore.Loader.Bitmap;
-using Brivelin.CyCore.Loader.Geometrie;
-using Brivelin.CyCore.Exports;
 
 using Brivelin.DalraVel;
 
@@ -27,27 +20,17 @@ using Brivelin.PrilaZo.IO;
 using Brivelin.PrilaZo.Win32;
 
 using Brivelin.CyGUI;
-using Brivelin.CyGUI.Menu;
-using Brivelin.CyGUI.Toolbar;
-using Brivelin.CyGUI.Statusbar;
-using Brivelin.CyGUI.Docking;
-using Brivelin.CyGUI.GridDocking;
 
-using Brivelin.CyAec;
 
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.PlugIns.PsiTherm.Elements.Tools;
-using Brivelin.PlugIns.PsiTherm.Elements.Commands;
-using Brivelin.PlugIns.PsiTherm.Elements.DetailElements;
 using Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend;
 using Brivelin.PlugIns.PsiTherm.Elements.ColorBar;
 using Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 
 using Brivelin.PlugIns.PsiTherm.Forms;
-using Brivelin.PlugIns.PsiTherm.Exporter;
 using Brivelin.PlugIns.PsiTherm.Resources;
-using Brivelin.PlugIns.PsiTherm.ViewMan;
 
 
 namespace Brivelin.PlugIns.PsiTherm

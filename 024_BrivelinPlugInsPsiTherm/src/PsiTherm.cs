@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Licensing;
 using Brivelin.CyCore.PlugIn;
-using Brivelin.CyCore.Util;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 using Brivelin.PlugIns.PsiTherm.Forms;
 

@@ -5,14 +5,12 @@ using System.Drawing;
 using System.Windows.Forms;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Geom;
 using Brivelin.PrilaZo;
 using Brivelin.PlugIns.PsiTherm;
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 using Brivelin.PlugIns.PsiTherm.L2DMatrix;
-using Brivelin.PlugIns.PsiTherm.PsiDocument.Observer;
 
 using A;
 

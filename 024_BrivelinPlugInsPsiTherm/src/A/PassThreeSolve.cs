@@ -7,11 +7,7 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyCore;
 using Brivelin.PlugIns.PsiTherm;
-using Brivelin.PlugIns.PsiTherm.Solvers;
-using Brivelin.PlugIns.PsiTherm.Tasks;
 using Brivelin.PlugIns.PsiTherm.Elements;
-using Brivelin.PlugIns.PsiTherm.Materials;
-using Brivelin.CyCore.CG3;
 using DraraLio.FVM;
 
 using Euklid = Brivelin.CyMath.Geo2D;

@@ -2,7 +2,6 @@ using System;
 using System.Windows.Forms;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Camera;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Tools;

@@ -5,21 +5,15 @@ using System.Text;
 using System.Runtime.Serialization;
 using Brivelin.CyCore;
 using Brivelin.CyMath;
-using Brivelin.CyCore.Ifc2x3Tools;
 using Brivelin.PrilaZo;
 using Brivelin.CyAEC.Elements;
 using Brivelin.PlugIns.PsiTherm.V2D;
-using Brivelin.PrilaZo.PsiThermConsistence;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyMath.Geo2D;
 using System.Resources;
 using Brivelin.CyGUI.Base;
 using DraraLio.Fem2DHeat.Plot;
-using Brivelin.CyAEC.Elements.Ifc2x2Tools;
-using Brivelin.CyAEC.Elements.Ifc2x2Tools.Roof_and_Floor_Profile;
 using Brivelin.CyCore.UndoRedo;
-using Brivelin.CyCore.V3D;
-using Brivelin.CyAEC.BasicObjects;
 using A;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements

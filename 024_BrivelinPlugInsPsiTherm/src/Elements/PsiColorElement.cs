@@ -11,7 +11,6 @@ using Brivelin.CyGUI.Base;
 using Brivelin.CyAEC.Elements;
 using DraraLio.Fem2DHeat.Plot;
 using Brivelin.PlugIns.PsiTherm.V2D;
-using DraraLio.Fem2DHeat.Functions;
 using Brivelin.CyCore.V2D;
 using Brivelin.PlugIns.PsiTherm.Views;
 

@@ -20,8 +20,6 @@ using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 using Brivelin.PlugIns.PsiTherm.Properties;
 using Brivelin.PlugIns.PsiTherm.V2D;
-using Brivelin.PlugIns.PsiTherm.GUI;
-using Brivelin.PlugIns.PsiTherm.GUI.ObjVis;
 using AECPlus;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements

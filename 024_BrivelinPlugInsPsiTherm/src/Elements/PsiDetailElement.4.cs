@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Elements;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
@@ -12,16 +11,9 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
-using Brivelin.PlugIns.PsiTherm.FVM;
 using Brivelin.PlugIns.PsiTherm.V2D;
 using MeFEM;
-using DraraLio.Boundaries;
-using DraraLio.Collections;
 using DraraLio.FVM;
-using Brivelin.PlugIns.PsiTherm.General;
-using Brivelin.PlugIns.PsiTherm.GUI.dlgWindows;
-using Brivelin.PlugIns.PsiTherm.Elements.Interfaces;
-using Brivelin.PlugIns.PsiTherm.Elements.UEnvelope;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements
 {

@@ -10,16 +10,8 @@ using A;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Events;
-using Brivelin.CyCore.Graph;
-using Brivelin.CyCore.Materials;
-using Brivelin.CyCore.Paint;
-using Brivelin.CyCore.Properties;
-using Brivelin.CyCore.Util;
 using Brivelin.CyMath;
-using Brivelin.CyMath.Dyn;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CyMath.ScOp;
 using Brivelin.DalraVel;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Collections;
@@ -30,7 +22,6 @@ using Brivelin.PlugIns.PsiTherm.Resources;
 using DraraLio;
 using DraraLio.Fem2DHeat;
 using DraraLio.FemMath;
-using DraraLio.Shared.Node;
 
 #endregion
 

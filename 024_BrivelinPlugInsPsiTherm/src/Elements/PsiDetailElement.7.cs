@@ -6,28 +6,19 @@ using System.Runtime.Serialization;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 
-using Brivelin.CyCore.Graphics;
 using Brivelin.CyCore.Graphics2D;
-using Brivelin.CyCore.Commands;
 
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Collections;
-using Brivelin.PrilaZo.Graphics;
-using Brivelin.PrilaZo.Geometry;
 
 using Brivelin.CyMath;
-using Brivelin.PlugIns.AEC;
-using Brivelin.PlugIns.CyGUI;
-using Brivelin.PlugIns.CyGUI.Forms;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Types;
 using Brivelin.CyGUI;
 
 using Brivelin.PlugIns.PsiTherm.Forms;
 
 using DraraLio;
-using DraraLio.Tools;
 using DraraLio.Fem2DHeat;
 using DraraLio.Fem2DHeat.Plot;
 

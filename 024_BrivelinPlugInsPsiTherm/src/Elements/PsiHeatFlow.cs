@@ -5,7 +5,6 @@ using Brivelin.CyCore;
 using Brivelin.CyMath;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.PrilaZo;
-using Brivelin.CyCore.Modelling.Geometry3D;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyCore.V2D;

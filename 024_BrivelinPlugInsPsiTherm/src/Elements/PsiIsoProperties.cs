@@ -5,9 +5,7 @@ using Brivelin.PlugIns.PsiTherm.Properties;
 
 using Brivelin.CyCore;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Forms.Design;
 using Brivelin.CyMath;
-using Brivelin.CyGUI.PropertyControls.Data;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyAEC.Elements;

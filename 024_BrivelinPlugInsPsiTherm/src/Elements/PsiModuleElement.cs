@@ -14,24 +14,15 @@ using Brivelin.CyCore.Graphics3D;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CyMath.Geo2D.Shapes;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
-using Brivelin.PrilaZo.Algorithms;
 
-using Brivelin.PrilaZo.Undo;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyGUI.Dialogs;
 
-using Brivelin.CyAEC.Models;
-using Brivelin.CyAEC.Elements.Generators;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Transformation.TemplateModifiers;
 
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyCore.Graphics3D.Shapes;
-using Brivelin.CyGUI.Wizards;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.PlugIns.PsiTherm.V2D;

@@ -5,7 +5,6 @@ using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Graphics2D;
-using Brivelin.CyCore.Projects;
 using Brivelin.CyCore.UndoRedo;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyGUI.Base;
@@ -20,7 +19,6 @@ using Infragistics.Shared;
 using CyGridTree = Brivelin.CyGUI.Controls.CyGridTree;
 
 using DraraLio.Fem2DHeat;
-using DraraLio.Fem2DHeat.OpenGL;
 using DraraLio.Fem2DHeat.Plot;
 
 using Brivelin.PlugIns.PsiTherm.Resources;

@@ -3,16 +3,12 @@ using System.Runtime.Serialization;
 using System.Security.Permissions;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Base;
-using Brivelin.CyCore.Elements;
 using Brivelin.CyCore.Graphics2D;
 
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Base;
-using Brivelin.CyAEC.Serialisation;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Materials;
 

@@ -1,10 +1,7 @@
 using System.Windows.Forms;
 using System.Xml.Serialization;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Base;
-using Brivelin.CyGUI.Forms;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Result;
 using Infragistics.Win;
 using Infragistics.Win.Misc;
 using Brivelin.PlugIns.PsiTherm.Elements;

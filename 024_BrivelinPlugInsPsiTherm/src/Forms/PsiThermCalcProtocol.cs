@@ -12,7 +12,6 @@ using Brivelin.PlugIns.PsiTherm.Printout;
 using MeltaBex;
 using Glaserdiagramm;
 using DraraLio;
-using DraraLio.DTO;
 using DraraLio.FVM;
 
 namespace Brivelin.PlugIns.PsiTherm.Forms

@@ -1,9 +1,7 @@
 using System;
 using System.Windows.Forms;
 
-using Brivelin.Utils.Logs;
 
-using Brivelin.PlugIns.PsiTherm.Base;
 
 namespace Brivelin.PlugIns.PsiTherm.Forms
 {

@@ -3,14 +3,11 @@ using System.Text;
 using System.Windows.Forms;
 using System.Resources;
 
-using Brivelin.PrilaZo.RegUtil;
-using Brivelin.CyGUI.Actions;
 using Brivelin.CyCore;
 
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Controls;
-using Brivelin.CyGUI.Utilities;
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.CyCore.Collections;
 using DraraLio.FemMath;

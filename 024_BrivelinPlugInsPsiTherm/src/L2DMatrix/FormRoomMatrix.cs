@@ -3,10 +3,6 @@ using System.Drawing;
 using System.Windows.Forms;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Map;
-using Brivelin.CyCore.Utilities;
-using Brivelin.CyGUI.Utilities;
-using Brivelin.CyGUI.TreeUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 

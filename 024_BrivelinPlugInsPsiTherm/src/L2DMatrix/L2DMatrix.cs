@@ -6,28 +6,12 @@ using System.Runtime.Serialization;
 using Brivelin.DalraVel;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Link2D;
 using Brivelin.CyMath;
-using Brivelin.CyMath.Func;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Collections;
-using Brivelin.PrilaZo.Collections.Serialization;
-using Brivelin.PrilaZo.Extensions;
-using Brivelin.CyGUI.Dialogs;
-using Brivelin.CyGUI.Extensions;
-using Brivelin.DalraVels.MeFemIng.Extensions;
-using Brivelin.DalraVels.MeFemIng.Windows;
-using Brivelin.DalraVel.CyApplication.UndoRedo;
-using Brivelin.DalraVel.Menus;
 
-using DraraLio.Geometry;
-using DraraLio.Fem;
-using DraraLio.Data;
-using DraraLio.Material;
 using DraraLio.Fem2DHeat;
-using DraraLio.Load;
-using DraraLio.Results;
 using DraraLio.Fem2DHeat.Plot;
 
 namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {

@@ -9,7 +9,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.PrilaZo;
-using Brivelin.DalraVels.MeFemIng.Windows;
 
 using Brivelin.PlugIns.PsiTherm.Elements;
 

@@ -14,7 +14,6 @@ using Brivelin.CyCore.Collections;
 using Brivelin.CyMath;
 using Brivelin.CyGUI;
 using Brivelin.PrilaZo;
-using Brivelin.PlugIns.PsiTherm.Options;
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;

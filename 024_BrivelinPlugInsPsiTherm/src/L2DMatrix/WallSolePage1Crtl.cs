@@ -11,12 +11,10 @@ using System.Globalization;
 using System.Threading;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Elements;
 using Brivelin.CyCore.Collections;
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.PlugIns.PsiTherm.Elements.FillDefinitions;
 using Brivelin.CyAEC.Materials;
 using Brivelin.PrilaZo;
 

@@ -1,15 +1,11 @@
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Observers;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Graphics2D;
-using Brivelin.CyCore.List;
 using Brivelin.CyCore.Text;
-using Brivelin.CyCore.V2Pln;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
-using Brivelin.CyMath.Base;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.DalraVel;

@@ -9,7 +9,6 @@ using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Base;
 using Brivelin.PrilaZo;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 

@@ -3,13 +3,9 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using System.Runtime.Serialization;
 
-using Brivelin.CyAEC.Core;
-using Brivelin.CyGUI.Core;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyAEC.Elements;
 using Brivelin.PlugIns.PsiTherm.Utils;
-using Brivelin.CyAEC.Base;
-using Brivelin.CyMath.Geometry;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 

@@ -13,8 +13,6 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
     using Brivelin.CyMath.Geo2D;
     using Brivelin.CyMath.Geo3D;
     using Brivelin.CyAEC.Materials;
-    using Brivelin.CyAEC.Color;
-    using Brivelin.CyAEC.FillPatternColors;
     using Matrix3 = CyMath.Matrix3;
 
     using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
@@ -26,8 +24,6 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
     using Arc = Brivelin.CyMath.Geo2D.Arc;
     using RectangleEx = Brivelin.CyMath.Geo2D.RectangleEx;
     using PolygonEx = Brivelin.CyMath.Geo2D.PolygonEx;
-    using CyGUI.Util.Binding;
-    using CyCore.Application;
     using CyGUI.Base;
     using PlugIns.PsiTherm.Elements.BoundaryLegend;
     using Brivelin.PrilaZo;

@@ -6,7 +6,6 @@ using System.Drawing;
 using System.Runtime.Serialization;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.FileSystem;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Text;
 using Brivelin.CyCore.V2D;
@@ -21,7 +20,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Collections;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
-using Brivelin.PlugIns.PsiTherm.FileSystem;
 using Brivelin.PlugIns.PsiTherm.V2D;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys

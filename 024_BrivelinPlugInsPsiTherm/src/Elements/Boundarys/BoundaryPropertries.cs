@@ -4,46 +4,26 @@ using System.Runtime.Serialization;
 using System.Security.Permissions;
 using System.Windows.Forms;
 
-using Brivelin.CyGUI.Tables;
-using Brivelin.CyCore.Tables;
-using Brivelin.CyCore.typeResult;
-using Brivelin.CyCore.IO.CSV;
-using Brivelin.CyCore.Units;
 using Brivelin.PrilaZo.Configuration;
 
-using Brivelin.CyGUI.Forms.SheetCalc;
-using Brivelin.CyGUI.V2.Manager;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyGUI.Graph;
-using Brivelin.CyGUI.Forms;
-using Brivelin.CyGUI.Forms.Utils;
-using Brivelin.CyGUI.Forms.Preferences;
 
 using Brivelin.CyMath;
-using Brivelin.CyMath.Computation;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Drawing;
 using Brivelin.CyCore.Text;
-using Brivelin.CyCore.Project;
-using Brivelin.CyCore.Graph;
-using Brivelin.CyCore.View;
 using Brivelin.CyCore.V2D;
 
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
-using Brivelin.PrilaZo.DalraVelCore;
 
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Utilities;
-using Brivelin.CyAEC.Lib.Data;
-using Brivelin.CyAEC.Dialogs;
 
 using Brivelin.PlugIns.PsiTherm;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;

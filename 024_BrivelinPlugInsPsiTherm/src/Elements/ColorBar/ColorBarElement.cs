@@ -15,13 +15,7 @@ using Brivelin.CyCore.V2D;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Collections;
-using Brivelin.CyGUI.Core;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyGUI.Editors;
-using Brivelin.CyGUI.Menus;
-using Brivelin.CyGUI.PV;
-using Brivelin.CyGUI.Tools;
 
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
@@ -29,13 +23,9 @@ using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 
 using Brivelin.DalraVel;
-using Brivelin.DalraVel.Collections;
 
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.SV2D;
-using Brivelin.CyCore.Snap;
 using Brivelin.CyGUI.Controls;
-using DraraLio.Fem2DHeat.Mesh;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
 {

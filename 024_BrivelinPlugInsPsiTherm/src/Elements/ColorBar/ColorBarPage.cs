@@ -11,7 +11,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyGUI;
 using Brivelin.PrilaZo;
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Properties;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;

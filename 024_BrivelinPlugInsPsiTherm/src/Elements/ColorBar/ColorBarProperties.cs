@@ -4,7 +4,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyCore.BaseObjectProperties;
 using Brivelin.CyAEC.Elements;
 using Brivelin.PlugIns.PsiTherm.Properties;
 using Brivelin.PlugIns.PsiTherm.Utils;

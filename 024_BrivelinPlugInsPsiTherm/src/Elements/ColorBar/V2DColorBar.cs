@@ -13,7 +13,6 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CyCore;
 using Brivelin.CyCore.V2D;
 using DraraLio.Fem2DHeat.Plot;
-using DraraLio.MeFemPlane.Project;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
 {

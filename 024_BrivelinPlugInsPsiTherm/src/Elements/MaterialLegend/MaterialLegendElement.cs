@@ -18,7 +18,6 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
     using CyMath.Geo3D;
     using CyMath.Geo2D;
     using CyMath.Extensions;
-    using CyCore.Parameters;
     using CyGUI.Base;
     using CyCore.V2D;
     using CyGUI.Drawing;
@@ -30,17 +29,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
     using CyAEC.Elements;
     using Brivelin.PrilaZo;
 
-    using Brivelin.AECPlus.Constructions;
-    using Brivelin.AECPlus.Constructions.Collections;
     using Brivelin.AECPlus.Elements;
-    using Brivelin.AECPlus.Extensions;
     using Brivelin.AECPlus.Tools;
-    using Brivelin.AECPlus.Tools.ForeignExchange;
-    using Brivelin.AECPlus.Tools.MaterialDatabase;
 
     using Brivelin.PlugIns.PsiTherm.Printout;
     using Brivelin.PlugIns.PsiTherm.Utils;
-    using Brivelin.CyCore.V2D.Settings.Locale;
 
     [Serializable]
     public class MaterialLegendElement : AECElement, IToggleOffsetProvider, ICloneable, ISerializable, IPsiThermElement

@@ -6,7 +6,6 @@ using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath.Geo3D;
 using System.Windows.Forms;
-using Brivelin.CyMath.GeoTools;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath;
 using Brivelin.CyGUI.Base;

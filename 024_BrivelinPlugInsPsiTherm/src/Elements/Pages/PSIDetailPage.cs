@@ -12,20 +12,12 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
 	using CyMath.Geo3D;
 	using CyMath.Geo2D;
 	using CyGUI.Base;
-	using CyGUI.Helper;
-	using CyCore.Parameters;
 	using CyCore.Collections;
-	using CyGUI.Parameters;
 	using CyGUI.Controls;
-	using CyGUI.Controls.Scriptbox;
-	using CyCore.V2D.Settings;
-	using CyGUI.Extensions;
 	using CyCore.V2D;
 	using CyGUI.Drawing;
-	using CyCore.V2D.Settings.Locale;
 
 	using Brivelin.AECPlus.Tools;
-	using Brivelin.AECPlus.Tools.Calculation;
 	using Brivelin.PlugIns.PsiTherm.Forms;
 	
 	using Infragistics.Win;

@@ -7,7 +7,6 @@ using Infragistics.Win.UltraWinTabControl;
 
 using Brivelin.CyGUI.Controls;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.PlugIn;
 using Brivelin.CyMath;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 

@@ -5,11 +5,9 @@ using System.Drawing;
 using System.Windows.Forms;
 
 using Brivelin.CyCore.Graphics2D;
-using Brivelin.CyCore.Math;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyAEC.Materials;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
-using Brivelin.PlugIns.PsiTherm.XMLTemplates;
 using Brivelin.PrilaZo;
 using Infragistics.Win;
 using Brivelin.CyGUI.Controls;

@@ -13,7 +13,6 @@ using Brivelin.CyGUI.Controls;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
-using Brivelin.CyCore.Plugins;
 using Brivelin.CyCore.Tools;
 using Brivelin.PlugIns.PsiTherm.Forms;
 using Brivelin.CyCore.Measurement;

@@ -12,19 +12,13 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Text;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Graphics2D;
-using Brivelin.CyCore.Materials;
 
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Container;
 using Brivelin.PrilaZo.Attributes;
-using Brivelin.PrilaZo.Measurement;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.Setting;
 
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
-using Brivelin.CyMath.Convert;
-using Brivelin.CyMath.Calculations;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 
@@ -33,7 +27,6 @@ using Brivelin.CyCore.V2D;
 using Brivelin.PlugIns.PsiTherm.V2D;
 
 // 3D classes
-using Brivelin.CyCore.V3D;
 
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyGUI.Base;

@@ -14,7 +14,6 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
     using Brivelin.PrilaZo;
     using Brivelin.PrilaZo.Attributes;
     using Brivelin.PlugIns.PsiTherm.Elements;
-    using Brivelin.PlugIns.PsiTherm.Elements.Properties;
     using Brivelin.PlugIns.PsiTherm.V2D;
     using NineRays.Obfuscator;
 

@@ -5,7 +5,6 @@ using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.PrilaZo;
-using Brivelin.CyCore.Interaction;
 using Brivelin.CyCore.Cursors;
 using Brivelin.PlugIns.PsiTherm.Forms;
 

@@ -6,7 +6,6 @@ using System.Text;
 using System.Windows.Forms;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Actions;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Printing;
@@ -15,14 +14,11 @@ using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Projections;
-using Brivelin.CyMath.Transformations;
 using Brivelin.CyMath.Collections;
 
 using Brivelin.PrilaZo;
 
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
-using Brivelin.CyGui;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements.Tools

@@ -1,14 +1,11 @@
 using System;
 using System.Drawing;
 using System.Windows.Forms;
-using Brivelin.CyCore.Configuration;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.Snapping;
 using Brivelin.CyCore.Graphics2D;
-using Brivelin.CyGUI.Cursors;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Collections;

@@ -1,15 +1,12 @@
 using System;
 using System.Windows.Forms;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Attributes;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Graphic2D;
 using Brivelin.CyMath;
-using Brivelin.CyMath.ExactMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyNcStruct;

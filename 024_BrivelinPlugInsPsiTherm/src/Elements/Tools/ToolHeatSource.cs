@@ -4,7 +4,6 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.UndoManagement;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;

@@ -8,7 +8,6 @@ using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.PrilaZo;
-using Brivelin.CyCore.UndoManagement;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyMath.Geo3D;
 using System.Windows.Forms;

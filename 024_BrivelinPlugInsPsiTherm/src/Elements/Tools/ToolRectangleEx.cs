@@ -10,9 +10,6 @@ using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Partitioners;
-using Brivelin.PlugIns.PsiTherm.ExceptionTypes;
-using Brivelin.PlugIns.PsiTherm.Elements.FundamentalStructures;
 using Brivelin.PrilaZo;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 

@@ -10,12 +10,9 @@ using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
-using Brivelin.CyCore.Camera;
-using Brivelin.CyCore.Rendering.Lines;
 using Brivelin.CyCore.Text;
 using Brivelin.PrilaZo.Windows.Forms;
 using Brivelin.PlugIns.PsiTherm.Elements.Text;
-using Brivelin.CyCore.Serialization.Xml;
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Application = Brivelin.CyCore.Application;
 

@@ -3,32 +3,16 @@ using System.Windows.Forms;
 using Brivelin.AECPlus.Elements;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Dialog;
-using Brivelin.CyCore.Imaging;
-using Brivelin.CyCore.Management;
-using Brivelin.CyCore.Management.Hittest;
-using Brivelin.CyCore.Management.Manipulation;
-using Brivelin.CyCore.Management.ObjectFogging;
-using Brivelin.CyCore.Management.ViewManagement;
-using Brivelin.CyCore.Management.ViewMapEvent;
-using Brivelin.CyCore.Management.ViewPortReader;
-using Brivelin.CyCore.Management.Visualization;
 using Brivelin.CyCore.Measurement;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyGUI.Management.ColorSet;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using Brivelin.PlugIns;
-using Brivelin.PlugIns.PsiTherm.Elements.Point;
-using Brivelin.PlugIns.PsiTherm.Management;
-using Brivelin.PlugIns.PsiTherm.Misc;
 using Message=Brivelin.CyCore.Management.ViewMapEvent.Message;
 using Brivelin.PlugIns.PsiTherm.Elements.Tools;
-using Brivelin.AECPlus.Elements.Tools;
-using Brivelin.WorkPackage.Elements.SuperElements;
 
 
 namespace Brivelin.PlugIns.PsiTherm.Elements.Tools

@@ -3,7 +3,6 @@ using System.Drawing;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.Interaction;
 using Brivelin.CyMath;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyCore.Measurement;

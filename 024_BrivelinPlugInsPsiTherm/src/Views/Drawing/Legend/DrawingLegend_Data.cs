@@ -1,9 +1,7 @@
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyMath.Func;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.PrilaZo.Collections;
-using Brivelin.PrilaZo.Misc;
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 using Brivelin.PlugIns.PsiTherm.L2DMatrix;

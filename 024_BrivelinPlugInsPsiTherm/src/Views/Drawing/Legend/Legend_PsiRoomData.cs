@@ -2,7 +2,6 @@ using Brivelin.CyCore.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Collections;
-using Brivelin.PrilaZo.Misc;
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 using System;
