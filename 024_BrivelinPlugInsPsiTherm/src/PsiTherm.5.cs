@@ -16,7 +16,6 @@ using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.PlugIns.PsiTherm.Elements.Text;
 using Brivelin.PlugIns.PsiTherm.Forms;
 
-using Glaserdiagramm;
 using Brivelin.PlugIns.PsiTherm.Forms.FuExport;
 
 using Application = Brivelin.CyCore.Application;

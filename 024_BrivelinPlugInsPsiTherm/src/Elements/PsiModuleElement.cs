@@ -167,7 +167,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         #endregion // _Transformation_
 
 
-        [AssignableProperty(typeof(ResourceHelper), "strPsiModuleProps", AssignablePropertyType.Scrollable, "", false)]
+        [AssignableProperty(typeof(ResourceHelper), "strPsiModuleProps", AssignablePropertyType.Composite)]
         public PsiModuleProperties PsiModuleProperties
         {
             get
@@ -249,7 +249,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         }
         #endregion // IPsiDetailElement
 
-        [AssignableProperty(typeof(ResourceHelper), "strDlgSuperElement", AssignablePropertyType.Scrollable, "", false)]
+        [AssignableProperty(typeof(ResourceHelper), "strDlgSuperElement", AssignablePropertyType.Composite)]
         public SuperElementBaseProperties SuperProps
         {
             get

@@ -324,7 +324,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 return true;
             }
         }
-        [AssignableProperty(typeof(ResourceHelper), "strPsiModuleProps", AssignablePropertyType.Scrollable, "")]
+        [AssignableProperty(typeof(ResourceHelper), "strPsiModuleProps", AssignablePropertyType.Composite)]
         public PsiModuleProperties PsiModuleProperties
         {
             get

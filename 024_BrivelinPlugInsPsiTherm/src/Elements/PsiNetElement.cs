@@ -16,7 +16,6 @@ using Brivelin.PrilaZo.Serialization;
 using Brivelin.MeltaBex;
 using DLL_6946;
 using Infragistics.Shared;
-using CyGridTree = Brivelin.CyGUI.Controls.CyGridTree;
 
 using DraraLio.Fem2DHeat;
 using DraraLio.Fem2DHeat.Plot;

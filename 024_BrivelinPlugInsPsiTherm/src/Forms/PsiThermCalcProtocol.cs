@@ -10,7 +10,6 @@ using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.PlugIns.PsiTherm.Mesh;
 using Brivelin.PlugIns.PsiTherm.Printout;
 using MeltaBex;
-using Glaserdiagramm;
 using DraraLio;
 using DraraLio.FVM;
 

@@ -5,7 +5,7 @@ using System.Drawing.Drawing2D;
 using System.Globalization;
 using System.Windows.Forms;
 
-namespace Glaserdiagramm
+namespace Brivelin.Glaserdiagramm
 {
     /// <summary>
     /// Glaser diagram of a layered section (DIN 4108-3): temperatures through the layers from the

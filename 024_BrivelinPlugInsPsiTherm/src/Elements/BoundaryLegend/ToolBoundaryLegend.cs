@@ -13,22 +13,16 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
     using Brivelin.CyMath.Geo2D;
     using Brivelin.CyMath.Geo3D;
     using Brivelin.CyAEC.Materials;
-    using Matrix3 = CyMath.Matrix3;
 
     using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
     using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
     using Brivelin.CyCore.Graphics2D;
 
-    using Rectangle = Brivelin.CyMath.Geo2D.Rectangle;
-    using Polygon = Brivelin.CyMath.Geo2D.Polygon;
-    using Arc = Brivelin.CyMath.Geo2D.Arc;
-    using RectangleEx = Brivelin.CyMath.Geo2D.RectangleEx;
-    using PolygonEx = Brivelin.CyMath.Geo2D.PolygonEx;
     using CyGUI.Base;
     using PlugIns.PsiTherm.Elements.BoundaryLegend;
     using Brivelin.PrilaZo;
     using Brivelin.CyCore.Cursors;
-    using Application = Brivelin.CyCore.Application.Application;
+    using Application = Brivelin.CyCore.Application;
 
     /// <summary>
     /// Component to create boundary legends

@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using Brivelin.CyCore;
 
 using Brivelin.CyMath;
-using Survey = Brivelin.CyMath.Geo3D.Survey3;
 
 using Brivelin.CyCore.Graphics2D;
 

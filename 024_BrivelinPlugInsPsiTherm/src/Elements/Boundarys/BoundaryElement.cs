@@ -1165,7 +1165,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
 
         #endregion
 
-        [AssignableProperty(typeof(ResourceHelper), "strBoundaryPlural", AssignablePropertyType.LinkedProperties)]
+        [AssignableProperty(typeof(ResourceHelper), "strBoundaryPlural", AssignablePropertyType.Reference)]
         public BoundaryPropertries BoundProps
         {
             get

@@ -429,7 +429,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
                 letteringProps.WithCustomizeLettering = value;
             }
         }
-        [AssignablePropertyAttribute(typeof(ResourceHelper), "strBoundaryDrawProperties", AssignablePropertyType.Complex)]
+        [AssignablePropertyAttribute(typeof(ResourceHelper), "strBoundaryDrawProperties", AssignablePropertyType.Composite)]
         public BoundaryDrawProperties LetteringProps
         {
             get

@@ -18,7 +18,6 @@ using Brivelin.PlugIns.PsiTherm.Forms;
 using Brivelin.CyCore.Measurement;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 using Brivelin.PlugIns.PsiTherm.Elements.Tools;
-using Glaserdiagramm;
 using Application = Brivelin.CyCore.Application;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements.Pages

@@ -6,7 +6,6 @@ using System.Runtime.Serialization;
 using System.Diagnostics;
 using NineRays.Obfuscator;
 
-using DraraLio = global::DraraLio.V2_1;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Text;

@@ -188,7 +188,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
         /// Gets the shape2 D props.
         /// </summary>
         /// <value>The shape2 D props.</value>
-        [AssignablePropertyAttribute(typeof(ResourceHelper), "strSuperCrossProperties", AssignablePropertyType.BasePropertiesTypeName)]
+        [AssignablePropertyAttribute(typeof(ResourceHelper), "strSuperCrossProperties", AssignablePropertyType.String)]
         public Shape2DProperties Shape2DProps
         {
             get

@@ -201,7 +201,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
         /// Gets or sets the mesh density.
         /// </summary>
         /// <value>The mesh density.</value>
-		[AssignablePropertyAttribute(typeof(ResourceHelper), "strMeshDensity", AssignablePropertyType.EnumType)]
+		[AssignablePropertyAttribute(typeof(ResourceHelper), "strMeshDensity", AssignablePropertyType.Enum)]
         public eSuperEleMeshDensity MeshDensity
 		{
 			get { return meshDensity; }
@@ -218,7 +218,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
         /// <summary>
         /// Gets/sets the IsHole-property.
         /// </summary>
-        [AssignablePropertyAttribute(typeof(ResourceHelper), "strAsHole", AssignablePropertyType.EnumType)]
+        [AssignablePropertyAttribute(typeof(ResourceHelper), "strAsHole", AssignablePropertyType.Enum)]
         public virtual bool IsHole
 		{
 			get { return isHole; }
@@ -232,7 +232,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
         /// <summary>
         /// Gets/sets the IsWindow4108-property.
         /// </summary>
-        [AssignablePropertyAttribute(typeof(ResourceHelper), "strWindosAsDIN4108", AssignablePropertyType.EnumType)]
+        [AssignablePropertyAttribute(typeof(ResourceHelper), "strWindosAsDIN4108", AssignablePropertyType.Enum)]
         public bool IsWindow4108
 		{
 			// A module also counts as a window, even when isWindow4108 is false.
@@ -244,7 +244,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
 		/// <summary>
 		/// Gets/sets the material.
 		/// </summary>
-		[AssignablePropertyAttribute(typeof(ResourceHelper), "strMaterial", AssignablePropertyType.MaterialInstance)]
+		[AssignablePropertyAttribute(typeof(ResourceHelper), "strMaterial", AssignablePropertyType.Object)]
 		public IAECMaterial Material
 		{
 			get

@@ -21,7 +21,6 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
     using System.Drawing;
     using System.Runtime.Serialization;
 
-    using Rect = Brivelin.CyCore.Graphics2D.Rect;
     #endregion
 
     /// <summary>

@@ -570,7 +570,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Text
 		//
 		// Persistable
 		//
-		[AssignableProperty( typeof( ResourceHelper ), "strLabelItemText", AssignablePropertyType.FriendlyName )]
+		[AssignableProperty( typeof( ResourceHelper ), "strLabelItemText", AssignablePropertyType.LabelText )]
 		public string ItemText
 		{
 			get
