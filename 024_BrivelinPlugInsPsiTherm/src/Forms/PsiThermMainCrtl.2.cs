@@ -3,14 +3,11 @@ using System.Text;
 using System.Windows.Forms;
 using System.Resources;
 
-using Brivelin.PrilaZo.RegUtil;
-using Brivelin.CyGUI.Actions;
 using Brivelin.CyCore;
 
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Controls;
-using Brivelin.CyGUI.Utilities;
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.CyCore.Collections;
 using DraraLio.FemMath;
@@ -430,7 +427,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             }
             catch (Exception ex)
             {
-                CyUtil.Logging.Log(this, ex.StackTrace, CyUtil.LoggingType.Error);
+                Brivelin.PrilaZo.Logging.Log(this, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
             }
             return UpdateDialogDataResult.None;
         }
@@ -485,7 +482,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             }
             catch (Exception ex)
             {
-                CyUtil.Logging.Log(this, ex.StackTrace, CyUtil.LoggingType.Error);
+                Brivelin.PrilaZo.Logging.Log(this, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
             }
         }
 

@@ -14,7 +14,6 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
     using Brivelin.PrilaZo;
     using Brivelin.PrilaZo.Attributes;
     using Brivelin.PlugIns.PsiTherm.Elements;
-    using Brivelin.PlugIns.PsiTherm.Elements.Properties;
     using Brivelin.PlugIns.PsiTherm.V2D;
     using NineRays.Obfuscator;
 
@@ -22,7 +21,6 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
     using System.Drawing;
     using System.Runtime.Serialization;
 
-    using Rect = Brivelin.CyCore.Graphics2D.Rect;
     #endregion
 
     /// <summary>

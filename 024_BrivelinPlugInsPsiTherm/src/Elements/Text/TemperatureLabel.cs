@@ -1,18 +1,15 @@
 using System;
 using System.Text;
 using System.Drawing;
-using Brivelin.CyCore.V2D.Styles;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Text;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.CyGUI.Utility;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Param;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Configuration;
@@ -573,7 +570,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Text
 		//
 		// Persistable
 		//
-		[AssignableProperty( typeof( ResourceHelper ), "strLabelItemText", AssignablePropertyType.FriendlyName )]
+		[AssignableProperty( typeof( ResourceHelper ), "strLabelItemText", AssignablePropertyType.LabelText )]
 		public string ItemText
 		{
 			get

@@ -5,55 +5,18 @@ using System.Windows.Forms;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Dialog;
-using Brivelin.CyCore.Imaging;
-using Brivelin.CyCore.Management.Navigation;
-using Brivelin.CyCore.Management.ObjectFogging;
-using Brivelin.CyCore.Management.ViewMapEvent;
-using Brivelin.CyCore.Management.ViewPortReader;
-using Brivelin.CyCore.Reporting;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyGUI.Management.ColorSet;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
-using Brivelin.AECPlus.Management;
 using Message=Brivelin.CyCore.Management.ViewMapEvent.Message;
 using Graphics=Brivelin.CyCore.Imaging.Graphics;
-using Brivelin.CyCore.Dialog.DiaBase;
-using Brivelin.CyCore.Management.Plugins;
 using Brivelin.PlugIns;
-using Brivelin.PlugIns.AECPlus.Settings;
-using Brivelin.PlugIns.AECPlus.Utility;
 using Brivelin.PlugIns.PsiTherm.Elements.Tools;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
-using Brivelin.PlugIns.PsiTherm.Customization;
-using Brivelin.PlugIns.PsiTherm.Dialogs;
 using Brivelin.PlugIns.PsiTherm.Elements;
-using Brivelin.PlugIns.PsiTherm.Elements.Point;
-using Brivelin.PlugIns.PsiTherm.Elements.Point.CircularGrid;
-using Brivelin.PlugIns.PsiTherm.Elements.Tools.ViewUpdate;
-using Brivelin.PlugIns.PsiTherm.Management;
-using Brivelin.PlugIns.PsiTherm.Management.DemandSolar;
-using Brivelin.PlugIns.PsiTherm.Management.HVAC;
-using Brivelin.PlugIns.PsiTherm.Management.ListWorksheet;
-using Brivelin.PlugIns.PsiTherm.Management.PizDataSource;
-using Brivelin.PlugIns.PsiTherm.Management.ProjectSettings;
-using Brivelin.PlugIns.PsiTherm.Management.ViewPortReader2;
-using Brivelin.PlugIns.PsiTherm.Missing;
-using Brivelin.PlugIns.PsiTherm.Reporting;
-using Brivelin.PlugIns.PsiTherm.Reporting.ListFactory;
-using Brivelin.PlugIns.PsiTherm.Reporting.ListWorksheet;
-using Brivelin.PlugIns.PsiTherm.Reporting.ListLabels;
-using Brivelin.PlugIns.PsiTherm.Reporting.TableDefinitions;
-using Brivelin.PsiTherm.Dialogues.ProjectNavigator;
-using Brivelin.PlugIns.PsiTherm.Elements.ArchiTools;
-using Brivelin.PlugIns.PsiTherm.Utility;
-using Brivelin.WorkPackage.Elements;
-using Brivelin.AECPlus.Elements.Tools;
-using Brivelin.WorkPackage.Elements.SuperElements;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 {
@@ -396,13 +359,13 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 
 			}
 
-			catch (CyUtil.BaseException)
+			catch (Brivelin.PrilaZo.BaseException)
 			{}
 			catch (Exception ex)
 			{
 				// Base exceptions are swallowed silently; anything else is logged, and the tool
 				// then returns whatever result it already had.
-				CyUtil.Logging.Log(this, "ErrorXCouldNotDoTan", ex, CyUtil.LoggingType.Error);
+				Brivelin.PrilaZo.Logging.Log(this, "ErrorXCouldNotDoTan", ex, Brivelin.PrilaZo.LoggingType.Error);
 			}
     
 			return retVal;

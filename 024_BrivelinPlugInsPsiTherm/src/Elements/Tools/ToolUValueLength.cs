@@ -3,32 +3,16 @@ using System.Windows.Forms;
 using Brivelin.AECPlus.Elements;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Dialog;
-using Brivelin.CyCore.Imaging;
-using Brivelin.CyCore.Management;
-using Brivelin.CyCore.Management.Hittest;
-using Brivelin.CyCore.Management.Manipulation;
-using Brivelin.CyCore.Management.ObjectFogging;
-using Brivelin.CyCore.Management.ViewManagement;
-using Brivelin.CyCore.Management.ViewMapEvent;
-using Brivelin.CyCore.Management.ViewPortReader;
-using Brivelin.CyCore.Management.Visualization;
 using Brivelin.CyCore.Measurement;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyGUI.Management.ColorSet;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using Brivelin.PlugIns;
-using Brivelin.PlugIns.PsiTherm.Elements.Point;
-using Brivelin.PlugIns.PsiTherm.Management;
-using Brivelin.PlugIns.PsiTherm.Misc;
 using Message=Brivelin.CyCore.Management.ViewMapEvent.Message;
 using Brivelin.PlugIns.PsiTherm.Elements.Tools;
-using Brivelin.AECPlus.Elements.Tools;
-using Brivelin.WorkPackage.Elements.SuperElements;
 
 
 namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
@@ -451,7 +435,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 			}
 			catch (Exception ex)
 			{
-                CyUtil.Logging.Log(this, "LMG_OBJECT_FAILED_TO_BE_CREATED", ex, CyUtil.LoggingType.Error);
+                Brivelin.PrilaZo.Logging.Log(this, "LMG_OBJECT_FAILED_TO_BE_CREATED", ex, Brivelin.PrilaZo.LoggingType.Error);
 				document.DocUndoManager.CloseEntry();
 				return;
 			}
