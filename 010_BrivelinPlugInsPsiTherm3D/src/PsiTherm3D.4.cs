@@ -8,9 +8,7 @@ using Brivelin.CyCore.Tools;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyNcStruct.Base;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyNcStruct.Universal3D;
 using Brivelin.DalraVel;
 using Brivelin.PrilaZo;
 using DortaRo.Common.Tools;
@@ -28,10 +26,7 @@ using Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools;
-using Brivelin.PlugIns.PsiTherm3D.Elements3D.Ucontrol;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue;
-using Brivelin.PlugIns.PsiTherm3D.Elements3D.ViewControls;
-using Brivelin.PlugIns.PsiTherm3D.Properties;
 
 namespace Brivelin.PlugIns.PsiTherm3D
 {

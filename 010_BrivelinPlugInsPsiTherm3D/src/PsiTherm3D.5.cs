@@ -6,7 +6,6 @@ using System.Resources;
 
 using Brivelin.DalraVel;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Entities;
 using Brivelin.CyCore.Tools;
 using Brivelin.PrilaZo;
 
@@ -26,19 +25,16 @@ using DortaRo.Elements;
 using Brivelin.CyCore.Cursors;
 
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Frames;
 
 
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
 using System.Drawing.Drawing2D;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;
-using Brivelin.CyCore.Undo;
 using System.Xml.Serialization;
 
 
 using Brivelin.CySolid;
-using Brivelin.CySolid.Elements.Basic;
 using Brivelin.CyGUI;
 using System.Drawing.Imaging;
 using combit.ListLabel23.DataProviders;
@@ -47,9 +43,6 @@ using DortaRo.Elements.SolidTools;
 using System.Diagnostics;
 using Brivelin.CyMath;
 using DortaRo.Elements.AreaElements;
-using Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools.Openings;
-using Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools.RoofElements;
-using Brivelin.PlugIns.PsiTherm3D.Elements3D.Calculator;
 using Brivelin.MeltaBex;
 using System.Runtime.InteropServices;
 

@@ -14,8 +14,6 @@ using Brivelin.CyGUI.Drawing;
 using Brivelin.PrilaZo;
 using Brivelin.CyCore.Tools;
 using Brivelin.AECPlus;
-using Brivelin.DortaRo.Common.Tools;
-using Brivelin.DortaRo.Elements.MoveAndCopy;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar;

@@ -2,37 +2,14 @@ using System;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.RadStd;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Visualization;
-using Brivelin.CyCore.Gui;
 using Brivelin.CyCore.Views;
 using Brivelin.CyCore.Settings;
-using Brivelin.CyCore.Rendering;
-using Brivelin.CyCore.Actions;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.Tools.ToolEventSinks;
-using Brivelin.CyCore.Tools.ToolLineSinks;
-using Brivelin.CyCore.Helpers;
-using Brivelin.CyCore.DataAccess;
-using Brivelin.CyCore.DataAccess.Tables;
-using Brivelin.CyCore.Framework;
-using Brivelin.CyCore.GEO2;
-using Brivelin.CyCore.Ifc.DataAccess;
-using Brivelin.CyCore.Cad.Views;
-using Brivelin.CyCore.CyDoc;
-using Brivelin.CyCore.I18N;
 
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Actions;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Stories;
-using Brivelin.CyAEC.DataAccess;
-using Brivelin.CyAEC.IfcDataAccess;
-using Brivelin.CyAEC.IfcDataAccess.Elements;
-using Brivelin.CyAEC.Views;
-using Brivelin.CyAEC.Rules;
 
 using System.Windows.Forms;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;

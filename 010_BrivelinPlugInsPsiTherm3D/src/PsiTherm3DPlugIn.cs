@@ -1,47 +1,25 @@
 using System.Windows.Forms;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Rendering;
-using Brivelin.CyCore.Visualization;
 using Brivelin.CyCore.Settings;
 using Brivelin.CyCore.Views;
-using Brivelin.CyCore.GEO2;
-using Brivelin.CyCore.GEO3;
-using Brivelin.CyCore.GEO2.Poly;
-using Brivelin.CyCore.Helpers;
-using Brivelin.CyCore.Ifc.DataAccess;
-using Brivelin.CyCore.I18N;
 using Brivelin.CyCore.Licensing;
 
 using Brivelin.DalraVel;
 using Brivelin.CyCore.Text;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.Tools.ToolEventSinks;
-using Brivelin.CyCore.Tools.ToolLineSinks;
 
-using Brivelin.MeltaBex.View;
-using Brivelin.MeltaBex.Vcl;
-using Brivelin.MeltaBex.RenderTech;
 
-using Brivelin.CyGui.MenuManager;
 
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 
-using Brivelin.CyAEC.DataAccess;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Helpers;
-using Brivelin.CyAEC.Substructure;
-using Brivelin.CyAEC.Rules;
-using Brivelin.CyAEC.Views;
 
-using Brivelin.MeltaBex.Visualization;
-using Brivelin.MeltaBex.Config;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;
 
 
-using Brivelin.CyCore.Views.Forms;
 using CyGui.Base.Forms;
 
 namespace Brivelin.PlugIns.PsiTherm3D

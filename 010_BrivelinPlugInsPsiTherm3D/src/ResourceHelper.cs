@@ -3,7 +3,6 @@ using System.Resources;
 using System.Windows.Forms;
 using System.Drawing;
 
-using Brivelin.CyCore.Visualization;
 
 namespace Brivelin.PlugIns.PsiTherm3D
 {

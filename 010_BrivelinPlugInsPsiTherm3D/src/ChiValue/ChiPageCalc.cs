@@ -3,8 +3,6 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;
-using Brivelin.PlugIns.PsiTherm3D.CalcServer;
-using Brivelin.PlugIns.PsiTherm3D.CalcServer.Model;
 using Infragistics.Win.Misc;
 using Brivelin.PrilaZo;
 

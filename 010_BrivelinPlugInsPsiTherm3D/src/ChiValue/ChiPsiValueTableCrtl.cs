@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Windows.Forms;
 using Brivelin.PrilaZo;
-using Brivelin.Interfaces;
 
 namespace Brivelin.PlugIns.PsiTherm3D.ChiValue {
 	/**

@@ -1,7 +1,6 @@
 using System;
 using System.Runtime.Serialization;
 using NineRays.Obfuscator;
-using Brivelin.PrilaZo.Exceptions;
 
 namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
 {

@@ -4,7 +4,6 @@ using System.Drawing;
 using Brivelin.CySolid.Collections;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
 using Brivelin.MeltaBex.Public;
-using Brivelin.PrilaZo.Math;
 using Brivelin.PlugIns.PsiTherm3D.Mesh;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
 using Brivelin.MeltaBex.Collections;

@@ -6,7 +6,6 @@ using Brivelin.CySolid;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
 using Brivelin.PlugIns.PsiTherm3D.Mesh;
 using Brivelin.PlugIns.PsiTherm3D.MathTools.VisibleSurfaceDetection;
-using Brivelin.PlugIns.PsiTherm3D.Elements3D.PlotPsi;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D

@@ -19,7 +19,6 @@ using Brivelin.CyAEC;
 using Brivelin.CyAEC.Materials;
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Elements;
-using Brivelin.PrilaZo.UndoRedo;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 {

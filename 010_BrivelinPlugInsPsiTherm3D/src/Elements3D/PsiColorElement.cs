@@ -4,7 +4,6 @@ using System.Text;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Graphics2D;
-using Brivelin.CyCore.Filters;
 
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
@@ -19,14 +18,8 @@ using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore.UndoRedo;
 using Brivelin.CyCore.V2D;
 
-using Brivelin.CyMath.Graphics;
-using Brivelin.CyMath.Tesselation;
 
 using DraraLio.Fem2DHeat;
-using DraraLio.Fem2DHeat.Solver;
-using DraraLio.Fem2DHeat.Fem2DElements;
-using DraraLio.Fem2DHeat.Sections;
-using DraraLio.Fem2DHeat.Nodes;
 using DraraLio.Fem2DHeat.Plot;
 
 

@@ -12,10 +12,7 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Collections;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PlugIns.PsiTherm3D.ChiValue;
-using Brivelin.PlugIns.PsiTherm3D.Elements3D.FE3D.Utility;
-using Brivelin.PlugIns.PsiTherm3D.Elements3D.Supplements.Master;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue;
-using Brivelin.PlugIns.PsiTherm3D.ResultsVisu;
 using NineRays.Obfuscator;
 
 using Color = System.Drawing.Color;

@@ -1,7 +1,6 @@
 using System;
 using System.Windows.Forms;
 
-using Brivelin.CyGUI.Edit;
 
 
 using Brivelin.CyMath;
@@ -16,7 +15,6 @@ using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Views;
 using Brivelin.CyCore.Sections;
 
-using Brivelin.AECPlus.Manager;
 
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Text;

@@ -4,11 +4,9 @@ using System.Drawing;
 using System.Windows.Forms;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;
 using Brivelin.CyMath;
-using Brivelin.PlugIns.PsiTherm3D.Base3D;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
-using Brivelin.CyMath.Mesh3D;
 using Brivelin.PlugIns.PsiTherm3D.Mesh;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Forms

@@ -3,9 +3,7 @@ using System.Globalization;
 using System.Windows.Forms;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Db;
 using Brivelin.CyCore.Text;
-using Brivelin.CyCore.ThermJ;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Drawing;

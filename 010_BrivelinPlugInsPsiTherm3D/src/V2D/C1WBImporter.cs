@@ -15,10 +15,8 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Collections;
-using Brivelin.CyMath.Tols;
 
 using Brivelin.CyAEC.Materials;
-using Brivelin.CyAEC.Connectors;
 
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;

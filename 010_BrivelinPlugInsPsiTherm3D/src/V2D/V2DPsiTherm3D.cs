@@ -8,8 +8,6 @@ using System.Drawing.Drawing2D;
 using System.Drawing.Imaging;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Db;
-using Brivelin.CyCore.ThermJ;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Drawing;

@@ -14,8 +14,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
 
-using Brivelin.MeltaBex.Vcl;
-using Brivelin.MeltaBex.RenderTech;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Views
 {

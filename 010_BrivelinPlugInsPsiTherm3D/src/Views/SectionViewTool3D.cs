@@ -13,7 +13,6 @@ using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Sections;
 
-using Brivelin.AECPlus.Manager;
 using Brivelin.AECPlus.GeoTools;
 
 using Brivelin.PlugIns.PsiTherm3D.Views;

@@ -4,14 +4,9 @@ using System.ComponentModel;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
-using Brivelin.CyGUI.Utils;
-using Brivelin.CyCore.Base;
-using Brivelin.CyCore.Enums;
 using Brivelin.CyMath;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PlugIns.PsiTherm3D.Utils;
-using Brivelin.PlugIns.PsiTherm3D.Elements;
-using Brivelin.PlugIns.PsiTherm3D.Elements.ElementExtendedProperties;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
 {

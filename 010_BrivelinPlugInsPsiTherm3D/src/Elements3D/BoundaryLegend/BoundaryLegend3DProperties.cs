@@ -2,17 +2,12 @@ using System;
 using System.Runtime.Serialization;
 using Brivelin.PrilaZo;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Base;
-using Brivelin.CyCore.Enums;
-using Brivelin.CyCore.Logging;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyCore.Events;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PlugIns.PsiTherm3D.Elements.ElementExtendedProperties;
 using Brivelin.PlugIns.PsiTherm3D.Utils;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend

@@ -3,7 +3,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Cursors;
-using Brivelin.PlugIns.PsiTherm3D.SensorPoints.Orientation;
 using System.Drawing;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend

@@ -1,7 +1,6 @@
 using System;
 using System.Text;
 
-using Brivelin.Base;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
@@ -11,13 +10,9 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
 
 using Brivelin.MeltaBex;
-using Brivelin.CyCore.Vu;
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Vu;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
-using Brivelin.GUI.DortaRo.Cursors;
-using Brivelin.GUI.DortaRo.Tools;
 
 using System.Windows.Forms;
 

@@ -16,7 +16,6 @@ using DortaRo.Core;
 using DortaRo.Operations;
 using DortaRo.Elements;
 
-using DraraLio.Fem2DHeat.BC3;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 {

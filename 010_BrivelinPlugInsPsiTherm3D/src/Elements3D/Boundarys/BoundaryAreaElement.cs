@@ -13,12 +13,9 @@ using Brivelin.CyNcStruct;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Collections;
-using Brivelin.PrilaZo.Controls;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Collections;
 using Brivelin.MeltaBex.Public;
-using Brivelin.MeltaBex.Public.Render;
-using Brivelin.PlugIns.PsiTherm3D.Gui;
 using Brivelin.PlugIns.PsiTherm3D.Mesh;
 using DortaRo.Elements.SlabElements;
 

@@ -7,9 +7,6 @@ using Brivelin.CyMath;
 using Brivelin.CyNcStruct;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Collections;
-using Brivelin.PrilaZo.Controls;
-using Brivelin.PrilaZo.SmartResources.FileIcons;
-using Brivelin.PlugIns.PsiTherm3D.Gui;
 using DortaRo.Elements.SlabElements;
 
 

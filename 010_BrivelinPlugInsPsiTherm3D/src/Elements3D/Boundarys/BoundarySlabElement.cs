@@ -7,8 +7,6 @@ using Brivelin.CyCore;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Collections;
-using Brivelin.PrilaZo.ListLabel;
-using Brivelin.PrilaZo.Charts;
 
 using Brivelin.CyGUI.Base;
 
@@ -16,37 +14,19 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 
-using Brivelin.CyCore.Geometry2D;
-using Brivelin.CyCore.SNodes;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Geometry3D;
-using Brivelin.CyCore.Actions;
 
 using Brivelin.MeltaBex.Collections;
 using Brivelin.MeltaBex.Public;
-using Brivelin.MeltaBex.Public.Scene;
-using Brivelin.MeltaBex.Public.Snapping;
 
-using Brivelin.MeltaBex.Geometry3D;
 
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Collections;
-using Brivelin.CyAEC.Types;
-using Brivelin.CyAEC.Properties;
-using Brivelin.CyAEC.Functions;
 
-using Brivelin.AECPlus.Geometry2D;
 using Brivelin.AECPlus.Elements.Common;
-using Brivelin.AECPlus.Functions;
 
 using Brivelin.CyNcStruct;
-using Brivelin.CyNcStruct.Elements.ProfileElements;
-using Brivelin.CyNcStruct.Elements.SlabElements;
 
-using Brivelin.DortaRo;
-using Brivelin.DortaRo.Elements.ProfileElements;
-using Brivelin.DortaRo.Elements.SlabElements;
-using Brivelin.DortaRo.PropTypes;
 
 using Brivelin.PlugIns.PsiTherm3D.Mesh;
 

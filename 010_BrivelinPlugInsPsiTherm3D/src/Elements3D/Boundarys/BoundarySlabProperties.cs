@@ -7,15 +7,10 @@ using DortaRo.Elements.SlabElements;
 using Brivelin.CyNcStruct;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.StructuredProperties;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.DataProvider;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyCore.UI;
 using Brivelin.CyMath;
 using Brivelin.MeltaBex.Geometry;
-using Brivelin.CyAEC.AreaMethods.AutoAreaManager;
-using Brivelin.CyGUI.StructuredProperties.PropertyManager;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 {

@@ -15,7 +15,6 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CyCore.Collections;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyCore.Draw;
 
 using Brivelin.CyAEC.Elements;
 using DraraLio.Fem2DHeat.Plot;

@@ -12,7 +12,6 @@ using Brivelin.CyCore.V2D;
 
 using DraraLio;
 using DraraLio.Fem2DHeat.Plot;
-using DraraLio.Fem2DHeat.BC4;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
 {

@@ -4,17 +4,12 @@ using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore;
 
-using Brivelin.CyCore.Shape;
-using Brivelin.CyCore.MacroLanguage;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.CySerialization;
 
-using Brivelin.PlugIns.PsiTherm3D.Elements;
-using Brivelin.PlugIns.PsiTherm3D.Elements3D.Shared;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
 {

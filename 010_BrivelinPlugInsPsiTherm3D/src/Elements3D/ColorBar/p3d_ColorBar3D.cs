@@ -18,9 +18,7 @@ using Brivelin.CyMath.Geo2D;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyAEC.Elements;
-using Brivelin.PlugIns.PsiTherm3D.Elements;
 
-using Brivelin.PlugIns.PsiTherm3D.Hilfe;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
 {

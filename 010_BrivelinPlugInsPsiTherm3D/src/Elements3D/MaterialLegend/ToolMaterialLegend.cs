@@ -6,7 +6,6 @@ using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PlugIns.PsiTherm3D.Printout;
-using Brivelin.CyAEC.Services;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.CyAEC.Materials;

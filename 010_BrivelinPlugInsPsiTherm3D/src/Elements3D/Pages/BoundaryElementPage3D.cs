@@ -10,7 +10,6 @@ using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
 using Brivelin.PlugIns.PsiTherm3D.Forms;
-using Brivelin.PlugIns.PsiTherm3D.IO;
 
 using Infragistics.Win.Misc;
 using Infragistics.Win.UltraWinEditors;

@@ -6,7 +6,6 @@ using System.Windows.Forms;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
-using Brivelin.PlugIns.PsiTherm3D.Elements.Boundarys;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
 using Brivelin.PlugIns.PsiTherm3D.Forms;

@@ -2,15 +2,10 @@ using System;
 using System.Diagnostics;
 using System.Windows.Forms;
 using System.ComponentModel;
-using Brivelin.CyCore.Base;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
 using Brivelin.CyGUI.Drawing;
-using Brivelin.PrilaZo.Math;
-using Brivelin.CyAEC.Base;
-using Brivelin.CyAEC.Containers;
-using Brivelin.CyAEC.Structural;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages {

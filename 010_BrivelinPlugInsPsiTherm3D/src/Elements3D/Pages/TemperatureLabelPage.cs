@@ -2,13 +2,8 @@ using System;
 using System.Diagnostics;
 using System.Windows.Forms;
 using System.ComponentModel;
-using Brivelin.CyCore.Base;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
-using Brivelin.PrilaZo.Math;
-using Brivelin.CyAEC.Base;
-using Brivelin.CyAEC.Containers;
-using Brivelin.CyAEC.Structural;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Text;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages {

@@ -9,13 +9,9 @@ using Infragistics.Win;
 using Infragistics.Win.UltraWinTabControl;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath;
-using Brivelin.DortaRo;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
-using Brivelin.CyGUI.SelectionControls;
-using Brivelin.AEC.AECPlus;
 using Infragistics.Win.Misc;
-using Brivelin.PlugIns.PsiTherm3D.Processing3D;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue;
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages
 {

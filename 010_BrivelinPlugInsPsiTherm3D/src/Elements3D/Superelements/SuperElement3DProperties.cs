@@ -13,12 +13,8 @@ using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Materials;
 using Brivelin.AECPlus.Elements;
-using Brivelin.AECPlus.Elements.Components;
 using Brivelin.AECPlus.Elements.Common;
-using Brivelin.AECPlus.Elements.Floors;
-using Brivelin.AECPlus.Materials;
 using Brivelin.MeltaBex.Public;
-using Brivelin.MeltaBex.Picking;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
 {

@@ -10,7 +10,6 @@ using Brivelin.PlugIns.PsiTherm3D.Mesh;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyNcStruct;
-using Brivelin.CyAEC.Enumerations;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.AECPlus.Elements.Common;

@@ -6,7 +6,6 @@ using Brivelin.PrilaZo;
 using Brivelin.CyMath;
 using Brivelin.CyNcStruct;
 using Brivelin.CyMath.Geo2D;
-using Brivelin.CyAEC.Enumerations;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
 {

@@ -6,7 +6,6 @@ using System.Runtime.Serialization;
 using System.Text;
 
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.Primitives;
 
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Drawing;

@@ -3,7 +3,6 @@ using System.Windows.Forms;
 
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Elements3D.GuidesBaseElements;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
@@ -13,10 +12,7 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex;
-using Brivelin.MeltaBex.Cursors;
-using Brivelin.MeltaBex.Nodes;
 using Brivelin.MeltaBex.Public;
-using Brivelin.CyWindows;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
 
 using DortaRo.Common;

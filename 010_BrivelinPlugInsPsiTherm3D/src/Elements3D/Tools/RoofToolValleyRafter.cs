@@ -8,7 +8,6 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyMath;
-using Brivelin.CyCore.Attributes;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 {

@@ -4,7 +4,6 @@ using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Tools;
 
-using Brivelin.CyDataExchange;
 
 using Brivelin.CyMath;
 

@@ -5,7 +5,6 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.CyCompat.CyAec;
 using Brivelin.CyCore.Text;
 using Brivelin.CyAEC.Elements;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Text;

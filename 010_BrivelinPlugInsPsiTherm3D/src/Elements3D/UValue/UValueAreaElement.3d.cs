@@ -10,7 +10,6 @@ using NineRays.Obfuscator;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.Tools.Snap;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
@@ -23,7 +22,6 @@ using Brivelin.PrilaZo;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Collections;
 using Brivelin.MeltaBex.Public;
-using Brivelin.MeltaBex.Data;
 using Brivelin.AECPlus;
 using Brivelin.AECPlus.Elements.Common;
 

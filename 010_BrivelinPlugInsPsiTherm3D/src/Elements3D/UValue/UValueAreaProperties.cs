@@ -9,7 +9,6 @@ using Brivelin.CyGUI.Resources;
 using Brivelin.CyMath;
 using Brivelin.PrilaZo;
 
-using Brivelin.AECPlus.Elements.Common.GUI;
 
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue

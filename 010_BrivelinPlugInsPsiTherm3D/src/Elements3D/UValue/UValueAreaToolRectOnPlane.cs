@@ -5,7 +5,6 @@ using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.CyCompat.CyAec;
 using Brivelin.CyAEC.Elements;
 using Brivelin.PrilaZo;
 
