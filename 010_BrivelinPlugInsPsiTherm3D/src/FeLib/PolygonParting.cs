@@ -378,7 +378,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.FeLib
         {
             foreach (MeshNode node in nodes)
             {
-                if (MeshGenerator3D.M(coord, node.coord))
+                if (MeshGenerator3D.isSameCoord(coord, node.coord))
                     return node;
             }
             return null;
@@ -551,7 +551,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.FeLib
                                     {
                                         // A hit on one of the face's corners is treated as
                                         // touching and skipped.
-                                        if (MeshGenerator3D.M(v3, is3.Intersection3))
+                                        if (MeshGenerator3D.isSameCoord(v3, is3.Intersection3))
                                         {
                                             found = true;
                                             break;

@@ -141,7 +141,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                     {
                         // A node matching any polygon vertex becomes a corner; the first match is
                         // enough.
-                        if (MeshGenerator3D.M(node.coord, cp))
+                        if (MeshGenerator3D.isSameCoord(node.coord, cp))
                         {
                             node.type |= NodeOnCorner;
                             break;
@@ -1506,7 +1506,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         {
             foreach (int i in face.indexList)
             {
-                if (mesh.coords[i].Inds.gv == node.M)
+                if (mesh.coords[i].Inds.GlobalIndex == node.M)
                     return true;
             }
             return false;

@@ -271,7 +271,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                   mmesh.coords[mhex8Face.indexList[2]].coord) * 0.5, superEleFaces, 8.999999999999999e-05);
                 if (retP != null)
                 {
-                  M(mmesh, mhex8Face, retP);
+                  MarkBoundaryNodes(mmesh, mhex8Face, retP);
                   // fInd counts every face, not just matched ones, so stored values are GetFaces
                   // indices 0-5.
                   boundFaceInds.Add(fInd);
@@ -363,7 +363,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             MacroSolidSurface[] mhex8Faces = GetFaces();
             foreach (int mhIndex in boundaryFaceInds)
             {
-              retVal.Add(mmesh.aaz(mhex8Faces[mhIndex]));
+              retVal.Add(mmesh.GetPolyFromMacroFace(mhex8Faces[mhIndex]));
             }
 
           }
@@ -380,7 +380,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         MacroMesh mmesh = parent.ParentDetail.DataMacroMesh;
 
         MacroSolidSurface[] faces = GetFaces();
-        Solid solid1 = M(mmesh,faces, ref center);
+        Solid solid1 = CreateVisuSolid(mmesh,faces, ref center);
         return solid1;
       }
 
@@ -398,7 +398,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
           iEle, iMaterial,
           nodes[0] + 1, nodes[1] + 1, nodes[2] + 1, nodes[3] + 1,
           nodes[4] + 1, nodes[5] + 1, nodes[6] + 1, nodes[7] + 1,
-          M(0), M(1), M(2), M(3), M(4), M(5)
+          GetFaceFlag(0), GetFaceFlag(1), GetFaceFlag(2), GetFaceFlag(3), GetFaceFlag(4), GetFaceFlag(5)
           );
       }
 
@@ -470,18 +470,18 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         }
       }
 
-      internal override List<MacroSolidClippedSurface> L(MacroMesh mmesh, Plane plane)
+      internal override List<MacroSolidClippedSurface> BeClipped(MacroMesh mmesh, Plane plane)
       {
         // Returns null when the T test fails, otherwise a list that may be empty; the cut is done
         // per tetrahedron.
-        if (!T(mmesh, plane))
+        if (!IsOnPositiveSide(mmesh, plane))
           return null;
         List<MacroSolidClippedSurface> retVal = new List<MacroSolidClippedSurface>();
         List<MacroFemEle> mtetraList = CutUpToTetraeder();
         // Throws NullReferenceException if the split failed and returned null.
         foreach (MacroTetraeder mTetrae in mtetraList)
         {
-          List<MacroSolidClippedSurface> lsc = mTetrae.M(mmesh, plane);
+          List<MacroSolidClippedSurface> lsc = mTetrae.BeClipped(mmesh, plane);
           if (lsc != null)
             retVal.AddRange(lsc);
         }

@@ -102,7 +102,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                         // An edge is matched only against a stored line running the opposite way
                         // (p1 to c2, p2 to c1), so the same edge walked in the same direction is
                         // not recognised as a duplicate.
-                        if (MeshGenerator3D.EQ(colLine.Line.p1, c2)) if (MeshGenerator3D.EQ(colLine.Line.p2, c1))
+                        if (MeshGenerator3D.isSameCoord(colLine.Line.p1, c2)) if (MeshGenerator3D.isSameCoord(colLine.Line.p2, c1))
                             {
                                 foundColLine = colLine;
                                 break;
@@ -233,7 +233,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                 {
                     if (FlagSet.AnyFlagsSet(macroSolidSurface.type, (byte)1))
                     {
-                        boundaryPolys.Add(macroMesh.ConstructPoly(macroSolidSurface));
+                        boundaryPolys.Add(macroMesh.GetPolyFromMacroFace(macroSolidSurface));
                     }
                 }
 

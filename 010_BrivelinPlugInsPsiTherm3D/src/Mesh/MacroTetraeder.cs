@@ -141,10 +141,10 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 
             if (Math.Abs(plane.GetDistance(iP1)) > 1e-05) return false;
             if (Math.Abs(plane.GetDistance(iP2)) > 1e-05) return false;
-            if (MeshGenerator3D.IsEqual(iP1, edge.P1)) return false;
-            if (MeshGenerator3D.IsEqual(iP2, edge.P1)) return false;
-            if (MeshGenerator3D.IsEqual(iP1, edge.P2)) return false;
-            if (MeshGenerator3D.IsEqual(iP2, edge.P2)) return false;
+            if (MeshGenerator3D.isSameCoord(iP1, edge.P1)) return false;
+            if (MeshGenerator3D.isSameCoord(iP2, edge.P1)) return false;
+            if (MeshGenerator3D.isSameCoord(iP1, edge.P2)) return false;
+            if (MeshGenerator3D.isSameCoord(iP2, edge.P2)) return false;
 
             RayXYZ rayXYZ = new RayXYZ(true, iP1, iP2);
             if (RayXYZ.InterSectionTwoLinesNormalized(edge, rayXYZ,
@@ -216,9 +216,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             isp.y = orig.y + dir.y * t;
             isp.z = orig.z + dir.z * t;
 
-            if (MeshGenerator3D.IsEqual(isp, vert0)) return false;
-            if (MeshGenerator3D.IsEqual(isp, vert1)) return false;
-            if (MeshGenerator3D.IsEqual(isp, vert2)) return false;
+            if (MeshGenerator3D.isSameCoord(isp, vert0)) return false;
+            if (MeshGenerator3D.isSameCoord(isp, vert1)) return false;
+            if (MeshGenerator3D.isSameCoord(isp, vert2)) return false;
 
             return true;
         }
@@ -436,8 +436,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                     ColoredLine3 foundLine = null;
                     foreach (ColoredLine3 l in lines)
                     {
-                        if (MeshGenerator3D.IsEqual(l.Line.p1, p2))
-                            if (MeshGenerator3D.IsEqual(l.Line.p2, p1))
+                        if (MeshGenerator3D.isSameCoord(l.Line.p1, p2))
+                            if (MeshGenerator3D.isSameCoord(l.Line.p2, p1))
                             {
                                 foundLine = l;
                                 break;
@@ -504,7 +504,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                                 superEleFaces, 8.999999999999999E-05);
                         if (poly != null)
                         {
-                            MatchBoundaryFace(mesh, face, poly);
+                            MarkBoundaryNodes(mesh, face, poly);
                             boundaryFaceIndsTmp.Add(iTmp);
                             boundarySuperPolyIndsTmp.Add(superEleFaces.IndexOf((Poly3Ex)poly.Tag));
                         }
