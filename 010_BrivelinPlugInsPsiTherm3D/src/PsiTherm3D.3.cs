@@ -25,7 +25,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 	{
         #region IPlugIn members
 
-        void IPlugIn.ActivatedView(ViewEventArgs e)
+        private void ActivatedView(ViewEventArgs e)
         {
             try
             {
@@ -206,18 +206,18 @@ namespace Brivelin.PlugIns.PsiTherm3D
             }
         }
 
-        void IPlugIn.DeactivatedView(ViewEventArgs e)
+        private void DeactivatedView(ViewEventArgs e)
         {
         }
 
-        void IPlugIn.ClosedDocument(DocumentEventArgs e)
+        private void ClosedDocument(DocumentEventArgs e)
         {
             // Clears the flag set in ActivatedView so the tool group is activated again for the
             // next document.
             this.bw = false; //Reset
         }
 
-        void IPlugIn.HelpTopics(IView view)
+        private void HelpTopics(IView view)
         {
             try
             {
@@ -230,7 +230,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 			}
         }
 
-        void IPlugIn.RunProjectStartCategory(ProjectStartCategorieEventArgs e)
+        private void RunProjectStartCategory(ProjectStartCategorieEventArgs e)
         {
             try
             {
@@ -375,7 +375,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 			view3D.VisuProps.BackgroundColor = Color.White;
 		}
 
-        void IPlugIn.ViewIndexChanged(ViewEventArgs e)
+        private void ViewIndexChanged(ViewEventArgs e)
         {
             try
             {
@@ -407,7 +407,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             }
         }
 
-        void IPlugIn.ToolClick(MDIParentToolEventHandlerArgs e)
+        private void ToolClick(MDIParentToolEventHandlerArgs e)
         {
             try
             {

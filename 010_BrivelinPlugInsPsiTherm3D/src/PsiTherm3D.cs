@@ -51,6 +51,11 @@ namespace Brivelin.PlugIns.PsiTherm3D
 
 				Application.DocManager.ActiveDocumentChanged += new DocumentEventHandler(this.CallActiveDocumentChanged);
 
+				// the plug-in's view, document and tool handlers (IPlugIn members of another version)
+				Application.DocManager.ActiveViewChanged += new ViewEventHandler(this.ActivatedView);
+				Application.DocManager.DocumentClosed += new DocumentEventHandler(this.ClosedDocument);
+				this._plugInHost.MDIParentTool += new MDIParentToolEventHandler(this.ToolClick);
+
 				// if the ActiveWindow has Changed
 				Application.DocManager.ViewCreated += new ViewEventHandler(this.CreationCategorie);
 

@@ -108,7 +108,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
         #endregion
 
         #region Property
-        [AssignableProperty(typeof(ResourceHelper), "strBoundaryPlural", AssignablePropertyType.ROProperty)]
+        [AssignableProperty(typeof(ResourceHelper), "strBoundaryPlural", AssignablePropertyType.ReadOnly)]
         public BoundaryPropertries3D BoundProps
         {
             get

@@ -185,7 +185,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
             set { visibleSurfaces = value; }
         }
 
-        [AssignableProperty(typeof(ResourceHelper), "strDlgSuperBarElement3D", AssignablePropertyType.DialogPage)]
+        [AssignableProperty(typeof(ResourceHelper), "strDlgSuperBarElement3D", AssignablePropertyType.PageDialog)]
         public SuperElement3DProperties SuperProps
         {
             // Returns the first SuperElement3DProperties in the property list, or null if there is

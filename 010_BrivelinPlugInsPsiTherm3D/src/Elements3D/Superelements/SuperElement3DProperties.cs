@@ -160,7 +160,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
             set { isWindow4108 = value; }
         }
 
-        [AssignableProperty(typeof(ResourceHelper), "strMaterial", AssignablePropertyType.Editor)]
+        [AssignableProperty(typeof(ResourceHelper), "strMaterial", AssignablePropertyType.Edit)]
         public IAECMaterial Material
         {
             get

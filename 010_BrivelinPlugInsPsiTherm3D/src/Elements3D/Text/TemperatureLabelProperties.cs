@@ -74,7 +74,7 @@ public class TemperatureLabelProperties : BaseProperties, ICyDialogPageProvider,
 	}
 
 	// Properties
-	[AssignableProperty(typeof(ResourceHelper), "strLabelItemText", AssignablePropertyType.TextBox)]
+	[AssignableProperty(typeof(ResourceHelper), "strLabelItemText", AssignablePropertyType.Input)]
 	public string ItemText
 	{
 		get { return itemText; }

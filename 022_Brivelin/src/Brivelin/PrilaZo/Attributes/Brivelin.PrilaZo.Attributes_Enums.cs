@@ -75,7 +75,9 @@ namespace Brivelin.PrilaZo.Attributes
     Value,
     Visible,
     WindowsIfSelectedType,
-    Write
+    Write,
+    Checkbox,
+    Table
   }
 
   #endregion
