@@ -11,6 +11,15 @@ namespace Brivelin.PlugIns.PsiTherm3D
         adiabat,
         earth,
         insideFree,
-        outsideFree
+        outsideFree,
+        rsValue,
+        outsidet,
+        N,
+        notDefined,
+        interComp,
+        cellar,
+        attic,
+        inlet,
+        outlet
     }
 }

@@ -27,7 +27,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 
         public MacroTetraeder(ISuperElement3D parent, int n1, int n2, int n3, int n4, bool checkDirection) : this(parent)
         {
-            MacroMesh mesh = (this.parent.Parent as PsiDetail3DElement).DataMacroMesh;
+            MacroMesh mesh = this.parent.ParentDetail.DataMacroMesh;
             if (checkDirection)
             {
                 Plane p = new Plane(mesh.coords[n1].coord,
@@ -423,7 +423,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         public override void GetColorLines(ISceneNode childVisuObject,
             Color4 color)
         {
-            MacroMesh mesh = (this.parent.Parent as PsiDetail3DElement).DataMacroMesh;
+            MacroMesh mesh = this.parent.ParentDetail.DataMacroMesh;
             List<ColoredLine3> lines = new List<ColoredLine3>();
             MacroSolidSurface[] surfaces = GetFaces();
             foreach (MacroSolidSurface face in surfaces)

@@ -9,7 +9,6 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyMath;
-using Brivelin.CyMath.Util;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 {

@@ -12,7 +12,6 @@ using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.Util;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
