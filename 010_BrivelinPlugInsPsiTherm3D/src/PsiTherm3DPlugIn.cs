@@ -20,7 +20,6 @@ using Brivelin.CyAEC;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;
 
 
-using CyGui.Base.Forms;
 
 namespace Brivelin.PlugIns.PsiTherm3D
 { 

@@ -10,6 +10,7 @@ using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
+using Brivelin.PlugIns.PsiTherm3D.Elements3D;
 using Brivelin.PrilaZo;
 
 using System.Windows.Forms;

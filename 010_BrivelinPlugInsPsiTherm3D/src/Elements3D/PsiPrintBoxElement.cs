@@ -4,6 +4,7 @@ using System.Text;
 
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
+using Brivelin.CyMath.Geo3D;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;

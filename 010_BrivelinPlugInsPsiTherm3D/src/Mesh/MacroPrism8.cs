@@ -12,7 +12,6 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
     using Brivelin.CyMath.Geo3D;
     using Brivelin.CyMath.Collections;
     using Brivelin.CySolid;
-    using A = BeaEex.A;
     
     /// <summary>
     /// Represents a prism element with 8 nodes.

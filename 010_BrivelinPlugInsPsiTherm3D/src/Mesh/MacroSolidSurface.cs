@@ -5,7 +5,6 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
   using System.Runtime.Serialization;
   using Brivelin.CyMath;
   using Brivelin.CyMath.Geo3D;
-  using A = BeaEex.A;
 
   /// <summary>
   /// Oberflaeche in einem Solid-Macro, mit Indizes, nicht pointern auf die Solid-Nodedefinitionen
