@@ -307,7 +307,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                     {
                         return;
                     }
-                    if (detail3dEl.mesh3D.fz.Count >= 1)
+                    if (detail3dEl.mesh3D._meshRefList.Count >= 1)
                     {
                         // The mesh file is written only after the result file succeeds. Both
                         // failures show the same message.

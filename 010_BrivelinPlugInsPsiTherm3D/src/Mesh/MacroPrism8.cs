@@ -445,7 +445,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                 {
                   isOutsideEdge = true;
                   Vector3 firstQ = (mmesh.coords[mHex8Sf.indexList[0]].coord + mmesh.coords[mHex8Sf.indexList[2]].coord) * 0.5;
-                  foreach (MeshSuperElement msEle in parent.ParentDetail.mesh3D.TheMeshSuperElements)
+                  foreach (MeshSuperElement msEle in parent.ParentDetail.mesh3D._meshRefList)
                   {
                     // The owning super element is skipped, since its own faces would always match.
                     if (!msEle.SuperEleRef.Equals(parent))

@@ -599,7 +599,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                                                                 mesh.coords[face.indexList[2]].coord) * 0.5;
 
                                     foreach (MeshSuperElement meshEle in
-                                        this.parent.ParentDetail.mesh3D.fz)
+                                        this.parent.ParentDetail.mesh3D._meshRefList)
                                     {
                                         if (meshEle.SuperEleRef.Equals(this.parent))
                                             continue;

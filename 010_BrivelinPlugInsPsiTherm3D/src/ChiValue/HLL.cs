@@ -1,0 +1,47 @@
+using System.Windows.Forms;
+
+using Brivelin.PlugIns.PsiTherm3D.Elements3D;
+
+namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
+{
+    /// <summary>
+    /// The data of the chi-value wizard for one detail: the U-value and psi-value rows its pages
+    /// edit (a page copies them in when they hold more rows than its table, and writes its table
+    /// back).
+    /// </summary>
+    internal class HLL
+    {
+        private readonly PsiDetail3DElement detail;
+        private readonly UValueList uValues = new UValueList();
+        private readonly PsiValueList psiValues = new PsiValueList();
+
+        public HLL(PsiDetail3DElement detail)
+        {
+            this.detail = detail;
+        }
+
+        public UValueList UValues
+        {
+            get { return uValues; }
+        }
+
+        public PsiValueList PsiValues
+        {
+            get { return psiValues; }
+        }
+
+        /// <summary>
+        /// The wizard data of the form the control is on, null when it is on no wizard form.
+        /// </summary>
+        public static HLL GetHLLFromControl(Control control)
+        {
+            for (Control c = control; c != null; c = c.Parent)
+            {
+                ALL form = c as ALL;
+                if (form != null)
+                    return form.L;
+            }
+            return null;
+        }
+    }
+}
