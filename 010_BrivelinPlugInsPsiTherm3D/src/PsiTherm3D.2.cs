@@ -133,7 +133,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                             {
                                 // If there is no detail element, nothing is inserted, even when
                                 // the file produced elements.
-                                PsiDetail3DElement element = aaf();
+                                PsiDetail3DElement element = GetActivePsiDetail3DElement();
                                 if (element != null)
                                 {
                                     foreach (BaseObject obj2 in list)
@@ -214,7 +214,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                                 foil.BaseObjectList.RemoveByType(typeof(PsiIsoElement), false);
                                 // Redraws the section from the geometry of the document's detail
                                 // after the old result drawings are removed.
-                                PsiTherm3D.L(view, view.ViewMap as ViewMapGeo, aag(L.Document), true);
+                                PsiTherm3D.L(view, view.ViewMap as ViewMapGeo, PsiDetail3DElement.Find(L.Document.ActiveFoil), true);
                                 withSolidGeometry = false;
                             }
                         }
@@ -226,7 +226,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             }
             try
             {
-                PsiDetail3DElement detail3d = aag(L.Document);
+                PsiDetail3DElement detail3d = PsiDetail3DElement.Find(L.Document.ActiveFoil);
                 if (detail3d != null)
                 {
                     foreach (object obj4 in L.Document.DocumentGroup.BaseObjectList)
@@ -270,7 +270,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             }
             // The detail is looked up again because the earlier lookup sat inside a try block
             // whose failure is swallowed.
-            PsiDetail3DElement detail3dEl = aag(L.Document);
+            PsiDetail3DElement detail3dEl = PsiDetail3DElement.Find(L.Document.ActiveFoil);
             if (detail3dEl != null)
             {
                 // Removing the detail from the view manager and inserting it again makes the views
@@ -300,7 +300,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             if (PsiTherm3D.L(true))
             {
-                PsiDetail3DElement detail3dEl = aag(L.Document);
+                PsiDetail3DElement detail3dEl = PsiDetail3DElement.Find(L.Document.ActiveFoil);
                 if (detail3dEl != null)
                 {
                     if (detail3dEl.mesh3D == null)
@@ -595,7 +595,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                     PsiTherm3DMainCrtl data = L.data as PsiTherm3DMainCrtl;
                     if (((data != null) && (data.TheViewRef != null)) && (data.PsiDetailProps != null))
                     {
-                        PsiDetail3DElement element = aaf();
+                        PsiDetail3DElement element = GetActivePsiDetail3DElement();
                         if (element != null)
                         {
                             // The loop runs over the detail's children as AEC elements and throws
@@ -634,7 +634,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
                 if (L.description == ePsiEventArgsDescription.eClickedAndClearCalculate)
                 {
-                    PsiDetail3DElement element = aaf();
+                    PsiDetail3DElement element = GetActivePsiDetail3DElement();
                     if ((element != null) && (element.DataMacroMesh != null))
                     {
                         // The calculation is cleared only when heat flows exist, which avoids
@@ -648,7 +648,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 }
                 if (L.description == ePsiEventArgsDescription.eClickedAndClearMesh)
                 {
-                    PsiDetail3DElement el = aaf();
+                    PsiDetail3DElement el = GetActivePsiDetail3DElement();
                     if (el != null && el.DataMacroMesh != null)
                     {
                         // The mesh is cleared only when coordinates exist.
@@ -721,7 +721,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                     if (L.PsiDetailProps != null)
                     {
                         ProjectPlannerAdressData data = null;
-                        PsiDetail3DElement element = aaf();
+                        PsiDetail3DElement element = GetActivePsiDetail3DElement();
                         if ((element == null) || !element.IsCalculated())
                         {
                             DialogResult result = MessageBox.Show(ResourceHelper.GetString(A.CLL.L(0x22d8)));
@@ -779,7 +779,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             try
             {
-                PsiDetail3DElement element = aaf();
+                PsiDetail3DElement element = GetActivePsiDetail3DElement();
                 if (element != null)
                 {
                     bu.SetPsiDetailPropertiesReference(element.DetailProps, L);

@@ -421,7 +421,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             }
             try
             {
-                PsiDetail3DElement psiDet = FindActivePsiDetail();
+                PsiDetail3DElement psiDet = GetActivePsiDetail3DElement();
                 if (psiDet == null)
                 {
                     DialogResult dr = MessageBox.Show(ResourceHelper.GetString("t_FEM_NET_executed_first"));
@@ -499,7 +499,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
                 // The detail lookup happens before the view and licence checks, so a missing
                 // detail shows its message even when there is no active view.
-                PsiDetail3DElement psiDet = FindActivePsiDetail();
+                PsiDetail3DElement psiDet = GetActivePsiDetail3DElement();
                 if (psiDet== null)
                 {
                     DialogResult dr = MessageBox.Show(ResourceHelper.GetString("t_FEM_NET_executed_first"));
@@ -592,7 +592,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             }
             try
             {
-                PsiDetail3DElement psiDet = FindActivePsiDetail();
+                PsiDetail3DElement psiDet = GetActivePsiDetail3DElement();
                 if (psiDet == null)
                 {
                     DialogResult dr = MessageBox.Show(ResourceHelper.GetString("t_FEM_NET_executed_first"));
@@ -638,7 +638,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 {
                     return;
                 }
-                PsiDetail3DElement psiDet = FindActivePsiDetail();
+                PsiDetail3DElement psiDet = GetActivePsiDetail3DElement();
                 if (psiDet == null)
                 {
                     return;

@@ -254,7 +254,7 @@ namespace A
                     return;
                 }
 
-                PsiDetail3DElement detail3DElement = PsiTherm3D.aaf();
+                PsiDetail3DElement detail3DElement = PsiTherm3D.GetActivePsiDetail3DElement();
 
                 if (!(detail3DElement == null))
                 {
@@ -761,7 +761,7 @@ namespace A
             {
                 bool flag = true;
 
-                PsiDetail3DElement detail3DElement = PsiTherm3D.aaf();
+                PsiDetail3DElement detail3DElement = PsiTherm3D.GetActivePsiDetail3DElement();
 
                 if (!(detail3DElement == null))
                 {

@@ -930,7 +930,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 		{
 			if (ownPlot == null || ownPlot.EleList.Count < 1)
 			{
-				PsiDetail3DElement psiSubProject = PsiTherm3D.GetDetail3DElement();
+				PsiDetail3DElement psiSubProject = PsiTherm3D.GetActivePsiDetail3DElement();
 				if (psiSubProject != null)
 				{
 					ownPlot = psiSubProject.OwnPlotForViewManager(viewMan);
@@ -960,7 +960,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 				float isoSpacing = (float)Plot2DProps.DrawIsoStepDistance;
 
 				float[] freeIsoTemperatures = null;
-				PsiDetail3DElement psiSubProject = PsiTherm3D.GetDetail3DElement();
+				PsiDetail3DElement psiSubProject = PsiTherm3D.GetActivePsiDetail3DElement();
 				if (psiSubProject != null)
 				{
 					freeIsoTemperatures = psiSubProject.DetailProps.GetFreeIsothermesTemperatures();

@@ -111,7 +111,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Extra
 
                 // onlly visible in detail view
                 // copy dimensionlines etc. to new view
-                PsiDetail3DElement detail3DElement = PsiTherm3D.ParentPsiDetail3D();
+                PsiDetail3DElement detail3DElement = PsiTherm3D.GetActivePsiDetail3DElement();
                 detail3DElement.ViewManChanged(viewManSection);
 
 

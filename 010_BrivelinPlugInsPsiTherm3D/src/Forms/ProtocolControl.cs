@@ -102,7 +102,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
       this.listLabel.AutoDefineNewPage += new AutoDefineNewPageHandler(LL_AutoDefineNewPageHandler2);
 
       // Planungsdaten holen1
-      _detail = PsiTherm3D.GetCurrentDetail();
+      _detail = PsiTherm3D.GetActivePsiDetail3DElement();
       if (_detail != null)
       {
         _siteData = _detail.Document.DataObjects.GetTypedObject(typeof(ProjectSiteAdressData)) as ProjectSiteAdressData;
@@ -186,7 +186,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
     private string GetPathToLLFile()
     {
       string language = IOManager.IORegistry[CyFileType.LlFile].DefaultPaths[0].Path;
-      PsiDetail3DElement detail = PsiTherm3D.GetCurrentDetail();
+      PsiDetail3DElement detail = PsiTherm3D.GetActivePsiDetail3DElement();
       string templateName = "PSI CALC Sheet.lsp";
       // Detail calculations of type fValue use a different report template file name.
       if (detail.DetailProps.CalcType == ePsiTherm3DTypeOfCalculation.fValue)
@@ -214,7 +214,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
     {
       try
       {
-        PsiDetail3DElement detail = PsiTherm3D.GetCurrentDetail();
+        PsiDetail3DElement detail = PsiTherm3D.GetActivePsiDetail3DElement();
         if (detail == null)
         {
           DialogResult dlgResult2 = MessageBox.Show(ResourceHelper.GetString("TxtNoProtDetailSelected"));
@@ -328,7 +328,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
     {
       try
       {
-        PsiDetail3DElement detail = PsiTherm3D.GetCurrentDetail();
+        PsiDetail3DElement detail = PsiTherm3D.GetActivePsiDetail3DElement();
 
         List<SelViewProjection> projList = new List<SelViewProjection>();
         projList.Add(new SelViewProjection(detail, this.PDRef.TheViewRef));
@@ -433,7 +433,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
       {
         ViewMap2D currentViewMap2D = aView.ViewMap as ViewMap2D;
         ViewMan2D currentViewMan2D = aView.ViewMap.ViewMan as ViewMan2D;
-        PsiDetail3DElement currentDetail = PsiTherm3D.GetCurrentDetail();
+        PsiDetail3DElement currentDetail = PsiTherm3D.GetActivePsiDetail3DElement();
         if (currentDetail == null)
           return null;
 

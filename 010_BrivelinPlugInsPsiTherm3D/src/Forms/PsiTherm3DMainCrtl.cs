@@ -421,7 +421,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         this.uliIsotherms2.Enabled = false;
         // Each geometry checkbox stays enabled only if the active element has items of that kind.
         // With no active element, all of them stay enabled.
-        PsiDetail3DElement element = PsiTherm3D.GetActPsiDetail3DElement();
+        PsiDetail3DElement element = PsiTherm3D.GetActivePsiDetail3DElement();
         if (element != null)
         {
           cbxDrawCollisionSolids.Enabled = element.CollisionSolids.Count > 0;
@@ -600,7 +600,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         return true;
       BView foil = viewRef.ViewMap.ViewFoil;
       //---------
-      PsiDetail3DElement myPsiDetail3DElement = PsiTherm3D.GetActPsiDetail3DElement();
+      PsiDetail3DElement myPsiDetail3DElement = PsiTherm3D.GetActivePsiDetail3DElement();
       if (myPsiDetail3DElement != null)
       {
         if (myPsiDetail3DElement.DataMacroMesh != null)
@@ -795,7 +795,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
     // user buttons
     private void _UpdateDrawingPropertiesProtocolPost_ClikEventHandler(object sender, System.EventArgs e)
     {
-      PsiDetail3DElement m = PsiTherm3D.GetActPsiDetail3DElement();
+      PsiDetail3DElement m = PsiTherm3D.GetActivePsiDetail3DElement();
       if (null != m)
       {
         // Without an active element, no protocol is shown.

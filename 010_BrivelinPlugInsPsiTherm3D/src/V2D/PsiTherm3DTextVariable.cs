@@ -16,7 +16,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.V2D
     }
     public override string GetValue(TextVariableArgs args)
     {
-      PsiDetail3DElement rahmen = PsiTherm3D.aaf();
+      PsiDetail3DElement rahmen = PsiTherm3D.GetActivePsiDetail3DElement();
       if (rahmen != null)
       {
         if (rahmen.DetailProps != null)

@@ -326,7 +326,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
 
                 viewManSection.ViewManKey = viewManKey;
 
-                PsiDetail3DElement detail3DElement = PsiTherm3D.ParentPsiDetail3D();
+                PsiDetail3DElement detail3DElement = PsiTherm3D.GetActivePsiDetail3DElement();
                 // Without a parent detail there is nothing to attach the view to. The finally
                 // block still re-enables the view managers.
                 if (detail3DElement == null)

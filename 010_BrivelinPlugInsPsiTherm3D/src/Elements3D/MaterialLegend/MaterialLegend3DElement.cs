@@ -196,7 +196,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
       // The origin is the left edge of the box, one column-header height below its top edge.
       Vector2 origin = new Vector2(this.Pos.x - width, Pos.y + props.Height * 0.5 - props.ColumnHeaderSize);
 
-      PsiDetail3DElement psiDetail = PsiTherm3D.aaf();
+      PsiDetail3DElement psiDetail = PsiTherm3D.GetActivePsiDetail3DElement();
       Plot2DElement plotElement = Plot2DElement.YL(this.Foil);
       if (psiDetail == null || null == plotElement)
       {

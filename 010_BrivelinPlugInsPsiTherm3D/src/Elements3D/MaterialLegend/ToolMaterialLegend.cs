@@ -44,7 +44,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
                 L = L.Clone() as MaterialLegend3DProperties;
 
             // Get material data
-            PsiDetail3DElement psi = PsiTherm3D.FindPsiDetail3DElement();
+            PsiDetail3DElement psi = PsiTherm3D.GetActivePsiDetail3DElement();
             // load materials to images
             List<MaterialItem> list = null;
             // If no PSI detail exists or the material search fails, the list stays null and the

@@ -31,7 +31,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages
     {
       get
       {
-        PsiDetail3DElement Detail = PsiTherm3D.SelectedElement;
+        PsiDetail3DElement Detail = PsiTherm3D.GetActivePsiDetail3DElement();
         return Detail == null ? null : Detail.DetailProps;
       }
     }

@@ -97,7 +97,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 		protected override void OnBeforeInsertToDocument(AECElement aec)
 		{
 			//  Get active Psi detail
-			PsiDetail3DElement detail = PsiTherm3D.GetActiveDetail() as PsiDetail3DElement;
+			PsiDetail3DElement detail = PsiTherm3D.GetActivePsiDetail3DElement() as PsiDetail3DElement;
 
 			//  Add to this detail as child element
 			if (detail != null)

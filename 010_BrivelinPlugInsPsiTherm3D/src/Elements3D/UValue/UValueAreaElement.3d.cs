@@ -413,7 +413,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue
             var t = ParentDetail;
             if (t == null)
             {
-                t = (PsiDetail3DElement)PsiTherm3D.GetActiveDetail();
+                t = (PsiDetail3DElement)PsiTherm3D.GetActivePsiDetail3DElement();
             }
             if (t != null)
             {
