@@ -136,6 +136,20 @@ namespace A
     }
 
     /// <summary>
+    /// Shows or hides the isotherms (PsiIsoElement) in the view.
+    /// </summary>
+    public bool IsothermsVisible
+    {
+      set
+      {
+        if (value)
+          viewMan.ViewVisibilities.SetBaseObjectTypeVisible(typeof(Brivelin.PlugIns.PsiTherm3D.Elements3D.PsiIsoElement));
+        else
+          viewMan.ViewVisibilities.SetBaseObjectTypeInvisible(typeof(Brivelin.PlugIns.PsiTherm3D.Elements3D.PsiIsoElement));
+      }
+    }
+
+    /// <summary>
     /// Inserts the object once; an object already in the view manager's dictionary is skipped, and
     /// failures during insertion are swallowed.
     /// </summary>

@@ -457,7 +457,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         BBox3 bBox3 = GetSizeInfoForPrintBoxOfProtocol(currentViewMan2D, currentDetail, tempPsiDetail3DProps, printBoxElement);
         int protoTypeWidth;
         int protoTypeHeight;
-        OFog protoTypeView;
+        A.OffscreenView2D protoTypeView;
         GetSizeInfoForPixAndSizeViewOfProtocolType(currentViewMap2D, currentViewMan2D, currentDetail, printBoxElement, bBox3, out protoTypeWidth, out protoTypeHeight, out protoTypeView);
 
         Visibility viewVis = protoTypeView.ViewMan.ViewVisibilities;
@@ -684,7 +684,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         if (printBoxElement == null)
         {
           // The view is zoomed to fit everything only when there is no print box. With a print
-          // box, the OFog keeps the box extent given to it.
+          // box, the A.OffscreenView2D keeps the box extent given to it.
           protoTypeView.ViewMap.ShowAll();
         }
 
@@ -759,7 +759,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
 
         // If drawing does not return a Bitmap, the bundled placeholder image is used, so callers
         // never get null from this path.
-        object drawType = protoTypeView.DrawV2DObjects();
+        object drawType = protoTypeView.CreateImage();
 
         result = drawType as Bitmap;
         if (result == null)
@@ -787,7 +787,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
     /// <summary>
     /// The detail's children are inserted first and the foil objects after them.
     /// </summary>
-    private static void FillPsiViewManWithSectionMapElements(ViewMap2D aViewMap2D, PsiDetail3DElement aDetail, OFog anOFog)
+    private static void FillPsiViewManWithSectionMapElements(ViewMap2D aViewMap2D, PsiDetail3DElement aDetail, A.OffscreenView2D anOFog)
     {
       // Insert the PSI calc output profile to fill ViewMan 
       foreach (BaseObject baseObject in aDetail.Children)
@@ -803,7 +803,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
     /// <summary>
     /// holt die Werte um die Größe und Höhe der Vorschau-Bitmap zu bestimmen
     /// </summary>
-    internal static void GetSizeInfoForPixAndSizeViewOfProtocolType(ViewMap2D aViewMap2D, ViewMan2D aViewMan2D, PsiDetail3DElement aDetail, PsiPrintBoxElement aPrintBox, BBox3 aSize, out int anOverviewWidth, out int anOverviewHeight, out OFog aFog)
+    internal static void GetSizeInfoForPixAndSizeViewOfProtocolType(ViewMap2D aViewMap2D, ViewMan2D aViewMan2D, PsiDetail3DElement aDetail, PsiPrintBoxElement aPrintBox, BBox3 aSize, out int anOverviewWidth, out int anOverviewHeight, out A.OffscreenView2D aFog)
     {
       // Each side is at least 100 px, even when the detail settings hold zero or a smaller value.
       anOverviewWidth = Math.Max(100, aDetail.DetailProps.PrintPixelWidth1);
@@ -827,7 +827,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
       }
 
       // Subviewobjekt
-      aFog = new OFog(
+      aFog = new A.OffscreenView2D(
         aSize,
         new System.Drawing.Rectangle(0, 0, anOverviewWidth, anOverviewHeight),
         aViewMap2D.ViewFoil);
