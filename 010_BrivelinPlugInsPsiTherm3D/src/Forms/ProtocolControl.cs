@@ -330,8 +330,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
       {
         PsiDetail3DElement detail = PsiTherm3D.GetActivePsiDetail3DElement();
 
-        List<SelViewProjection> projList = new List<SelViewProjection>();
-        projList.Add(new SelViewProjection(detail, this.PDRef.TheViewRef));
+        List<A.DetailViewItem> projList = new List<A.DetailViewItem>();
+        projList.Add(new A.DetailViewItem(detail, this.PDRef.TheViewRef));
 
         return GetLLItemsFromSelectedViews(projList, detail.DetailProps);
       }
@@ -353,12 +353,12 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
     /// One item is created per projection whose detail has at least one child view. Details without
     /// views are skipped silently.
     /// </summary>
-    public List<PsiTherm3DItem> GetLLItemsFromSelectedViews(List<SelViewProjection> someProjections, PsiDetail3DProperties someDetailProps)
+    public List<PsiTherm3DItem> GetLLItemsFromSelectedViews(List<A.DetailViewItem> someProjections, PsiDetail3DProperties someDetailProps)
     {
       List<PsiTherm3DItem> items = new List<PsiTherm3DItem>();
       try
       {
-        foreach (SelViewProjection projectionLoop in someProjections)
+        foreach (A.DetailViewItem projectionLoop in someProjections)
         {
           List<BView2D> childViews = projectionLoop.Detail.GetChildViews();
           if (childViews.Count > 0)
