@@ -1,4 +1,4 @@
-// Stand-in for Infragistics.Win.UltraWinEditors (check box, text box, option set, font name box, combo and time zone
+// Stand-in for Infragistics.Win.UltraWinEditors (check box, text box, option set, font name box, combo, time zone and track bar
 // editors) and the value list items they show: real Windows Forms controls, only the members the callers use.
 using System;
 using System.Collections.Generic;
@@ -205,5 +205,13 @@ namespace Infragistics.Win.UltraWinEditors
                 Items.Add(new ValueListItem(info, info.ToString()));
             }
         }
+    }
+
+    /// <summary>A track bar: MinValue/MaxValue are the range, ValueObject the value as an object.</summary>
+    public class UltraTrackBar : TrackBar
+    {
+        public int MinValue { get { return Minimum; } set { Minimum = value; } }
+        public int MaxValue { get { return Maximum; } set { Maximum = value; } }
+        public object ValueObject { get { return Value; } set { Value = Convert.ToInt32(value); } }
     }
 }

@@ -75,6 +75,13 @@ namespace Infragistics.Win.UltraWinTabControl
     }
     public delegate void SelectedTabChangedEventHandler(object sender, SelectedTabChangedEventArgs e);
 
+    public class SelectedTabChangingEventArgs : System.ComponentModel.CancelEventArgs
+    {
+        public SelectedTabChangingEventArgs(UltraTab tab) { Tab = tab; }
+        public UltraTab Tab { get; }
+    }
+    public delegate void SelectedTabChangingEventHandler(object sender, SelectedTabChangingEventArgs e);
+
     public class ActiveTabChangedEventArgs : EventArgs
     {
         public ActiveTabChangedEventArgs(UltraTab tab) { Tab = tab; }
@@ -102,6 +109,7 @@ namespace Infragistics.Win.UltraWinTabControl
         public Margins TabPageMargins { get; } = new Margins();
         public DefaultableBoolean ShowButtonSeparators { get; set; }
         public event SelectedTabChangedEventHandler SelectedTabChanged;
+        public event SelectedTabChangingEventHandler SelectedTabChanging;
         public event ActiveTabChangedEventHandler ActiveTabChanged;
 
         public new UltraTab SelectedTab
@@ -156,6 +164,16 @@ namespace Infragistics.Win.UltraWinTabControl
                 }
             }
             finally { syncing = false; ResumeLayout(); }
+        }
+
+        /// <summary>SelectedTabChanging may cancel the change to the tab of the page being selected.</summary>
+        protected override void OnSelecting(TabControlCancelEventArgs e)
+        {
+            base.OnSelecting(e);
+            if (syncing || e.Cancel || SelectedTabChanging == null) return;
+            var args = new SelectedTabChangingEventArgs((e.TabPage as UltraTabPageControl)?.Tab);
+            SelectedTabChanging(this, args);
+            e.Cancel = args.Cancel;
         }
 
         protected override void OnSelectedIndexChanged(EventArgs e)
