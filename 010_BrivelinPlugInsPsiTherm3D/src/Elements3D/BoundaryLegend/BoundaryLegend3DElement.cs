@@ -1,6 +1,5 @@
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
 {
-    using A = Annotations;
     using System;
     using System.Collections.Generic;
     using System.Collections;
