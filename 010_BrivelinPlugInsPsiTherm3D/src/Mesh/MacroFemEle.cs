@@ -89,6 +89,15 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         }
 
         /// <summary>
+        /// An element is valid when it is not degenerated and has a volume.
+        /// </summary>
+        public bool Validate()
+        {
+            MacroMesh mesh = parent.ParentDetail.DataMacroMesh;
+            return !IsDegenerated(mesh) && Math.Abs(CalcVolume(mesh)) > MeshGenerator3D.MESH3D_EPS;
+        }
+
+        /// <summary>
         /// True when a node of the element lies on the positive side of the plane.
         /// </summary>
         internal bool IsOnPositiveSide(MacroMesh mesh, Plane plane)

@@ -17,6 +17,8 @@ using Brivelin.PrilaZo.Collections;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;
 using DortaRo.Elements;
 using DraraLio.Fem3DHeat;
+using SewElement = Brivelin.PlugIns.PsiTherm3D.Refinement.ElementRefinement;
+using SewEdge = Brivelin.PlugIns.PsiTherm3D.Refinement.EdgeSplit;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 {
@@ -615,7 +617,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 				List<MacroFemEle> newElements = new List<MacroFemEle>();
 				foreach (SewElement sew in sewElements)
 				{
-					List<MacroFemEle> divided = sew.DivideTetraeders();
+					List<MacroFemEle> divided = sew.CutToTetrahedra();
 					if (divided != null && divided.Count > 0)
 					{
 						sele.SuperEleRef.MeshMacroEleList.Remove(sew.Element);
@@ -655,7 +657,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 				List<MacroFemEle> newElements = new List<MacroFemEle>();
 				foreach (SewElement sew in sewElements)
 				{
-					List<MacroFemEle> divided = sew.DivideElements();
+					List<MacroFemEle> divided = sew.Refine();
 					if (divided != null && divided.Count > 0)
 					{
 						// Prisms that were divided are dropped from the list; other elements stay
@@ -923,12 +925,12 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 								{
 									sew = findOrAddSewElement(sewElements, ele, sele);
 								}
-								SewEdge sewEdge = sew.GetEdge(edge.n1, edge.n2);
+								SewEdge sewEdge = sew.GetOrAddEdgeSplit(edge.n1, edge.n2);
 								// Each node index is stored once per edge, even when it is found
 								// again through another box.
-								if (!sewEdge.InsertedNodes.Contains(node.Inds.GlobalIndex))
+								if (!sewEdge.SplitNodes.Contains(node.Inds.GlobalIndex))
 								{
-									sewEdge.InsertedNodes.Add(node.Inds.GlobalIndex);
+									sewEdge.SplitNodes.Add(node.Inds.GlobalIndex);
 								}
 							}
 						}
@@ -1082,10 +1084,10 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 							}
 						}
 
-						SewEdge sewEdge = sew.GetEdge(edge.n1, edge.n2);
-						if (!sewEdge.InsertedNodes.Contains(nodeIndex))
+						SewEdge sewEdge = sew.GetOrAddEdgeSplit(edge.n1, edge.n2);
+						if (!sewEdge.SplitNodes.Contains(nodeIndex))
 						{
-							sewEdge.InsertedNodes.Add(nodeIndex);
+							sewEdge.SplitNodes.Add(nodeIndex);
 						}
 					}
 				}
