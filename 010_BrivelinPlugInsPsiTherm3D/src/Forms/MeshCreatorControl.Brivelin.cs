@@ -104,7 +104,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         {
             PsiDetail3DElement element = m_Element;
             MeshGenerator3D generator = new MeshGenerator3D(element, e);
-            bool result = generator.Execute(this);
+            bool result = generator.createMesh(this);
             if (element.mesh3D == null)
                 return false;
             return true;
