@@ -268,6 +268,32 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 			mesh3D = null;
 		}
 
+		/// <summary>
+		/// Makes the macro mesh in the mesh creator window (its worker runs the mesh generator);
+		/// true when the detail then has a mesh with nodes.
+		/// </summary>
+		public bool GenerateMacroMesh()
+		{
+			using (MeshCreatorControl dlg = new MeshCreatorControl(this))
+			{
+				dlg.ShowDialog();
+			}
+			return dataMacroMesh != null && dataMacroMesh.coords.Count > 0;
+		}
+
+		/// <summary>
+		/// Runs the heat-flow calculation in the calculation protocol window; true when the
+		/// detail then holds the heat flows.
+		/// </summary>
+		public bool CalculateHeatFlow(bool showProtocol)
+		{
+			using (PsiTherm3DCalcProtocol dlg = new PsiTherm3DCalcProtocol(this))
+			{
+				dlg.ShowDialog();
+			}
+			return IsCalculated();
+		}
+
 		/// <summary>A change of the detail's geometry makes its mesh invalid.</summary>
 		public void DirtyMacroMesh(bool update)
 		{
