@@ -350,7 +350,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
 
         private void DrawRows(ViewMan2D viewMan, Vector2 topLeft, double[] xCoordinates)
         {
-            PsiDetail3DElement detail3Ds = PsiTherm3D.GetDetail3DS();
+            PsiDetail3DElement detail3Ds = PsiTherm3D.GetActivePsiDetail3DElement();
             if (detail3Ds == null)
                 return;
             BoundaryLegend3DProperties legendProps = this.BoundaryLegendProps;

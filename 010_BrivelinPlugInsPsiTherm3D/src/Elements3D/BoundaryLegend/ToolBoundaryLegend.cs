@@ -54,7 +54,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
 
 
 			//--
-			PsiDetail3DElement dt = PsiTherm3D.GetDetail();
+			PsiDetail3DElement dt = PsiTherm3D.GetActivePsiDetail3DElement();
 
 			// Count stays 0 when details, results or the boundary list are missing; the calc type
 			// picks Psi or F-value results.

@@ -84,7 +84,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 		/// </summary>
 		protected override void OnBeforeInsertToDocument(AECElement aec)
 		{
-			PsiDetail3DElement detail3d = PsiTherm3D.GetPsiDetail3DElement();
+			PsiDetail3DElement detail3d = PsiTherm3D.GetActivePsiDetail3DElement();
 			if (detail3d != null)
 			{
 				detail3d.AddChildElement(aec as IAECElement, false);
@@ -192,7 +192,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 
 		protected override void OnBeforeInsertToDocument(AECElement aec)
 		{
-			PsiDetail3DElement detail3d = PsiTherm3D.GetPsiDetail3DElement();
+			PsiDetail3DElement detail3d = PsiTherm3D.GetActivePsiDetail3DElement();
 			if (detail3d != null)
 			{
 				detail3d.AddChildElement(aec as IAECElement, false);
@@ -287,7 +287,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 
 		protected override void OnBeforeInsertToDocument(AECElement aec)
 		{
-			PsiDetail3DElement detail3d = PsiTherm3D.GetPsiDetail3DElement();
+			PsiDetail3DElement detail3d = PsiTherm3D.GetActivePsiDetail3DElement();
 			if (detail3d != null)
 			{
 				int res = detail3d.AddChildElement(aec as IAECElement, false);

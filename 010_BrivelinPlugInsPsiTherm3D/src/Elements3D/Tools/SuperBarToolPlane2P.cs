@@ -135,7 +135,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
         protected override void OnBeforeInsertToDocument(AECElement aec)
         {
             // add to detail element
-            PsiDetail3DElement detail3D = PsiTherm3D.SearchForDetail();
+            PsiDetail3DElement detail3D = PsiTherm3D.GetActivePsiDetail3DElement();
             if (detail3D != null)
             {
                 int index = detail3D.AddChildElement(aec, false);

@@ -71,7 +71,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 		protected override void OnBeforeInsertToDocument(AECElement aec)
 		{
 			// With no current host, the slab is still inserted but has no parent detail.
-			PsiDetail3DElement parent = PsiTherm3D.CurrentMainAreaHost();
+			PsiDetail3DElement parent = PsiTherm3D.GetActivePsiDetail3DElement();
 			if (parent != null) { int pid = parent.AddChildElement(aec, false); }
 		}
 

@@ -65,7 +65,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 
 		protected override void OnBeforeInsertToDocument(AECElement aec)
 		{
-			PsiDetail3DElement parent = PsiTherm3D.CurrentMainAreaHost();
+			PsiDetail3DElement parent = PsiTherm3D.GetActivePsiDetail3DElement();
 			if (parent != null) { parent.AddChildElement(aec, false); }
 		}
 

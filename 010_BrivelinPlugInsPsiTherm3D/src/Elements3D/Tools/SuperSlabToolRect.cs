@@ -66,7 +66,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 
 		protected override void OnBeforeInsertToDocument(AECElement aec)
 		{
-			PsiDetail3DElement parent = PsiTherm3D.CurrentMainAreaHost();
+			PsiDetail3DElement parent = PsiTherm3D.GetActivePsiDetail3DElement();
 			// Parent assignment is skipped when no main-area host exists.
 			if (parent != null) { int pid = parent.AddChildElement(aec, false); }
 		}

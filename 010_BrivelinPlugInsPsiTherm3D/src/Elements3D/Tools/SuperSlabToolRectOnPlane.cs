@@ -54,7 +54,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
         protected override void OnBeforeInsertToDocument(CyAEC.Elements.AECElement aec)
         {
             // add to detail element
-            PsiDetail3DElement detail3D = PsiTherm3D.SearchForDetail();
+            PsiDetail3DElement detail3D = PsiTherm3D.GetActivePsiDetail3DElement();
             // With no detail found, the element is inserted without a parent detail.
             if (detail3D != null)
             {

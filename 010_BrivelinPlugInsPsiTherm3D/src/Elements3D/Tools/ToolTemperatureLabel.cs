@@ -198,7 +198,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 							startViewMap = currentViewMap;
 
 							// switch ON the display the wall labels
-							PsiDetail3DElement psiDetail3DElement = PsiTherm3D.GetPsiDetail3DElementActive();
+							PsiDetail3DElement psiDetail3DElement = PsiTherm3D.GetActivePsiDetail3DElement();
 							// Turns the detail's labels on when they are off, so the new label can
 							// be seen.
 							if (psiDetail3DElement.DetailProps.DrawLabels == false)

@@ -87,7 +87,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue
 
 		protected override void OnBeforeInsertToDocument(AECElement aec)
 		{
-			PsiDetail3DElement psiDetail3DElement = PsiTherm3D.GetPsiDetail3DElementActive();
+			PsiDetail3DElement psiDetail3DElement = PsiTherm3D.GetActivePsiDetail3DElement();
 			if (psiDetail3DElement != null)
 			{
 				// The element joins the active detail before insertion; with no active detail it

@@ -60,7 +60,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue
 
 		protected override void OnBeforeInsertToDocument(AECElement aec)
 		{
-			PsiDetail3DElement psiDetail3DElement = PsiTherm3D.GetPsiDetail3DElementActive();
+			PsiDetail3DElement psiDetail3DElement = PsiTherm3D.GetActivePsiDetail3DElement();
 			if (psiDetail3DElement != null)
 			{
 				int addResult = psiDetail3DElement.AddChildElement(aec, false);
