@@ -323,34 +323,34 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				// registered above for that pair.
 				superSlabTools.AttachToBaseObjectType(typeof(Elements3D.Superelements.SuperSlabElement), 0);
 				CategorieData.CategoryTools.Add(superSlabTools);
-				superSlabTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(1679), A.CLL.L(1756), SuperSlabTool1ImageIndex, new ToolClickEventHandler(this.SuperSlabTool1Click)));
-				superSlabTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(1785), A.CLL.L(1862), SuperSlabTool2ImageIndex, new ToolClickEventHandler(this.SuperSlabTool2Click)));
-				superSlabTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(1891), A.CLL.L(1968), SuperSlabTool3ImageIndex, new ToolClickEventHandler(this.SuperSlabTool3Click)));
-				superSlabTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(2007), A.CLL.L(2084), SuperSlabTool4ImageIndex, new ToolClickEventHandler(this.SuperSlabTool4Click)));
+				superSlabTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(1679), A.CLL.L(1756), SuperSlabTool1ImageIndex, new ToolClickEventHandler(this.OnSuperSlabRect)));
+				superSlabTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(1785), A.CLL.L(1862), SuperSlabTool2ImageIndex, new ToolClickEventHandler(this.OnSuperSlabRectOnPlane)));
+				superSlabTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(1891), A.CLL.L(1968), SuperSlabTool3ImageIndex, new ToolClickEventHandler(this.OnSuperSlabPoly)));
+				superSlabTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(2007), A.CLL.L(2084), SuperSlabTool4ImageIndex, new ToolClickEventHandler(this.OnSuperSlabPolyOnPlane)));
 
 				// super bar tools
 				ToolsData superBarTools = CreateToolsGroup(A.CLL.L(2123), A.CLL.L(2200), SuperBarImageIndex);
 				superBarTools.AttachToBaseObjectType(typeof(Elements3D.Superelements.SuperBarElement), 0);
 				CategorieData.CategoryTools.Add(superBarTools);
-				superBarTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(2241), A.CLL.L(2318), SuperBarTool1ImageIndex, new ToolClickEventHandler(this.SuperBarTool1Click)));
-				superBarTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(2341), A.CLL.L(2418), SuperBarTool2ImageIndex, new ToolClickEventHandler(this.SuperBarTool2Click)));
+				superBarTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(2241), A.CLL.L(2318), SuperBarTool1ImageIndex, new ToolClickEventHandler(this.OnAddBarTool)));
+				superBarTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(2341), A.CLL.L(2418), SuperBarTool2ImageIndex, new ToolClickEventHandler(this.OnSuperBarPlane2P)));
 
 				// guide roof tools
 				ToolsData guideRoofTools = CreateToolsGroup(A.CLL.L(2451), A.CLL.L(2528), GuideRoofImageIndex);
 				guideRoofTools.AttachToBaseObjectType(typeof(Elements3D.Superelements.GuideRoofElement), 0);
 				CategorieData.CategoryTools.Add(guideRoofTools);
-				guideRoofTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(2565), A.CLL.L(2642), GuideRoofTool1ImageIndex, new ToolClickEventHandler(this.GuideRoofTool1Click)));
-				guideRoofTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(2675), A.CLL.L(2752), GuideRoofTool2ImageIndex, new ToolClickEventHandler(this.GuideRoofTool2Click)));
-				guideRoofTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(2791), A.CLL.L(2868), GuideRoofTool3ImageIndex, new ToolClickEventHandler(this.GuideRoofTool3Click)));
+				guideRoofTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(2565), A.CLL.L(2642), GuideRoofTool1ImageIndex, new ToolClickEventHandler(this.OnRoofSingle)));
+				guideRoofTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(2675), A.CLL.L(2752), GuideRoofTool2ImageIndex, new ToolClickEventHandler(this.OnRoofHipRafter)));
+				guideRoofTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(2791), A.CLL.L(2868), GuideRoofTool3ImageIndex, new ToolClickEventHandler(this.OnRoofValleyRafter)));
 
 				// boundary tools inside
 				ToolsData boundaryInsideTools = CreateToolsGroup(A.CLL.L(2913), A.CLL.L(2990), BoundaryInsideImageIndex);
 				boundaryInsideTools.AttachToBaseObjectType(typeof(Elements3D.Boundarys.BoundarySlabElement), 0);
 				CategorieData.CategoryTools.Add(boundaryInsideTools);
-				boundaryInsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3033), A.CLL.L(3110), BoundaryTool1ImageIndex, new ToolClickEventHandler(this.BoundaryInsideTool1Click)));
-				boundaryInsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3157), A.CLL.L(3234), BoundaryTool2ImageIndex, new ToolClickEventHandler(this.BoundaryInsideTool2Click)));
-				boundaryInsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3281), A.CLL.L(3358), BoundaryTool3ImageIndex, new ToolClickEventHandler(this.BoundaryInsideTool3Click)));
-				boundaryInsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3407), A.CLL.L(3484), BoundaryTool4ImageIndex, new ToolClickEventHandler(this.BoundaryInsideTool4Click)));
+				boundaryInsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3033), A.CLL.L(3110), BoundaryTool1ImageIndex, new ToolClickEventHandler(this.OnBoundaryAreaRectInside)));
+				boundaryInsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3157), A.CLL.L(3234), BoundaryTool2ImageIndex, new ToolClickEventHandler(this.OnBoundaryAreaPolyInside)));
+				boundaryInsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3281), A.CLL.L(3358), BoundaryTool3ImageIndex, new ToolClickEventHandler(this.OnBoundarySlabRectInside)));
+				boundaryInsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3407), A.CLL.L(3484), BoundaryTool4ImageIndex, new ToolClickEventHandler(this.OnBoundarySlabPolyInside)));
 
 				// boundary tools outside
 				ToolsData boundaryOutsideTools = CreateToolsGroup(A.CLL.L(3533), A.CLL.L(3610), BoundaryOutsideImageIndex);
@@ -360,27 +360,27 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				CategorieData.CategoryTools.Add(boundaryOutsideTools);
 				// The outside and free tools reuse the name keys and images of the matching inside
 				// tools. Only the Guids and click handlers differ.
-				boundaryOutsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3655), A.CLL.L(3110), BoundaryTool1ImageIndex, new ToolClickEventHandler(this.BoundaryOutsideTool1Click)));
-				boundaryOutsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3732), A.CLL.L(3234), BoundaryTool2ImageIndex, new ToolClickEventHandler(this.BoundaryOutsideTool2Click)));
-				boundaryOutsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3809), A.CLL.L(3358), BoundaryTool3ImageIndex, new ToolClickEventHandler(this.BoundaryOutsideTool3Click)));
-				boundaryOutsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3886), A.CLL.L(3484), BoundaryTool4ImageIndex, new ToolClickEventHandler(this.BoundaryOutsideTool4Click)));
+				boundaryOutsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3655), A.CLL.L(3110), BoundaryTool1ImageIndex, new ToolClickEventHandler(this.OnBoundaryAreaRectOutside)));
+				boundaryOutsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3732), A.CLL.L(3234), BoundaryTool2ImageIndex, new ToolClickEventHandler(this.OnBoundaryAreaPolyOutside)));
+				boundaryOutsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3809), A.CLL.L(3358), BoundaryTool3ImageIndex, new ToolClickEventHandler(this.OnBoundarySlabRectOutside)));
+				boundaryOutsideTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(3886), A.CLL.L(3484), BoundaryTool4ImageIndex, new ToolClickEventHandler(this.OnBoundarySlabPolyOutside)));
 
 				// boundary tools free
 				ToolsData boundaryFreeTools = CreateToolsGroup(A.CLL.L(3963), A.CLL.L(4040), BoundaryFreeImageIndex);
 				// Free boundaries attach to index 2, matching the free property sets (bT = 2).
 				boundaryFreeTools.AttachToBaseObjectType(typeof(Elements3D.Boundarys.BoundarySlabElement), 2);
 				CategorieData.CategoryTools.Add(boundaryFreeTools);
-				boundaryFreeTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(4079), A.CLL.L(3110), BoundaryTool1ImageIndex, new ToolClickEventHandler(this.BoundaryFreeTool1Click)));
-				boundaryFreeTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(4156), A.CLL.L(3234), BoundaryTool2ImageIndex, new ToolClickEventHandler(this.BoundaryFreeTool2Click)));
-				boundaryFreeTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(4233), A.CLL.L(3358), BoundaryTool3ImageIndex, new ToolClickEventHandler(this.BoundaryFreeTool3Click)));
-				boundaryFreeTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(4310), A.CLL.L(3484), BoundaryTool4ImageIndex, new ToolClickEventHandler(this.BoundaryFreeTool4Click)));
+				boundaryFreeTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(4079), A.CLL.L(3110), BoundaryTool1ImageIndex, new ToolClickEventHandler(this.OnBoundaryAreaRectFree)));
+				boundaryFreeTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(4156), A.CLL.L(3234), BoundaryTool2ImageIndex, new ToolClickEventHandler(this.OnBoundaryAreaPolyFree)));
+				boundaryFreeTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(4233), A.CLL.L(3358), BoundaryTool3ImageIndex, new ToolClickEventHandler(this.OnBoundarySlabRectFree)));
+				boundaryFreeTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(4310), A.CLL.L(3484), BoundaryTool4ImageIndex, new ToolClickEventHandler(this.OnBoundarySlabPolyFree)));
 
 				// U-value area tools
 				ToolsData uValueAreaTools = CreateToolsGroup(A.CLL.L(4387), A.CLL.L(4464), UValueAreaImageIndex);
 				uValueAreaTools.AttachToBaseObjectType(typeof(Elements3D.UValue.UValueAreaElement), 0);
 				CategorieData.CategoryTools.Add(uValueAreaTools);
-				uValueAreaTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(4507), A.CLL.L(4584), UValueAreaTool1ImageIndex, new ToolClickEventHandler(this.UValueAreaTool1Click)));
-				uValueAreaTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(4625), A.CLL.L(4702), UValueAreaTool2ImageIndex, new ToolClickEventHandler(this.UValueAreaTool2Click)));
+				uValueAreaTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(4507), A.CLL.L(4584), UValueAreaTool1ImageIndex, new ToolClickEventHandler(this.OnUValueAreaRect)));
+				uValueAreaTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(4625), A.CLL.L(4702), UValueAreaTool2ImageIndex, new ToolClickEventHandler(this.OnUValueAreaPoly)));
 
 				// detail tools
 				ToolsData separator = CreateToolsSeparator(A.CLL.L(4743));
@@ -426,13 +426,13 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				temperatureLabelTools.AttachToBaseObjectType(typeof(Elements3D.Text.TemperatureLabel), 0);
 				CategorieData.CategoryTools.Add(temperatureLabelTools);
 				PrintToolsList.Add(temperatureLabelTools);
-				temperatureLabelTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(5720), A.CLL.L(5797), TemperatureLabelToolImageIndex, new ToolClickEventHandler(this.TemperatureLabelToolClick)));
+				temperatureLabelTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(5720), A.CLL.L(5797), TemperatureLabelToolImageIndex, new ToolClickEventHandler(Plot2DTemperatureLabelTool_OnToolClicked)));
 
 				ToolsData printBoxTools = CreateToolsGroup(A.CLL.L(5848), A.CLL.L(5925), PrintBoxImageIndex);
 				printBoxTools.AttachToBaseObjectType(typeof(Elements3D.PsiPrintBoxElement), 0);
 				PrintToolsList.Add(printBoxTools);
 				CategorieData.CategoryTools.Add(printBoxTools);
-				ToolsData printBoxTool = CreateToolsData(A.CLL.L(5966), A.CLL.L(6043), PrintBoxToolImageIndex, new ToolClickEventHandler(this.PrintBoxToolClick));
+				ToolsData printBoxTool = CreateToolsData(A.CLL.L(5966), A.CLL.L(6043), PrintBoxToolImageIndex, new ToolClickEventHandler(PrintBoxTool_OnToolClicked));
 				// Both the print box group and its single tool are put into PrintToolsList.
 				PrintToolsList.Add(printBoxTool);
 				printBoxTools.SubOrHowTools.Add(printBoxTool);
@@ -471,21 +471,21 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				// further tool groups
 				ToolsData toolGroup1 = CreateToolsGroup(A.CLL.L(6961), A.CLL.L(7038), ToolGroup1ImageIndex);
 				CategorieData.CategoryTools.Add(toolGroup1);
-				toolGroup1.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7069), A.CLL.L(7146), ToolGroup1Tool1ImageIndex, new ToolClickEventHandler(this.ToolGroup1Tool1Click)));
-				toolGroup1.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7177), A.CLL.L(7254), ToolGroup1Tool2ImageIndex, new ToolClickEventHandler(this.ToolGroup1Tool2Click)));
-				toolGroup1.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7287), A.CLL.L(7364), ToolGroup1Tool3ImageIndex, new ToolClickEventHandler(this.ToolGroup1Tool3Click)));
-				toolGroup1.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7393), A.CLL.L(7470), ToolGroup1Tool4ImageIndex, new ToolClickEventHandler(this.ToolGroup1Tool4Click)));
-				toolGroup1.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7501), A.CLL.L(7578), ToolGroup1Tool5ImageIndex, new ToolClickEventHandler(this.ToolGroup1Tool5Click)));
+				toolGroup1.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7069), A.CLL.L(7146), ToolGroup1Tool1ImageIndex, new ToolClickEventHandler(this.OnBarTrimMode1)));
+				toolGroup1.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7177), A.CLL.L(7254), ToolGroup1Tool2ImageIndex, new ToolClickEventHandler(this.OnBarTrimMode2)));
+				toolGroup1.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7287), A.CLL.L(7364), ToolGroup1Tool3ImageIndex, new ToolClickEventHandler(this.OnElementCutMode1)));
+				toolGroup1.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7393), A.CLL.L(7470), ToolGroup1Tool4ImageIndex, new ToolClickEventHandler(this.OnElementCutMode2)));
+				toolGroup1.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7501), A.CLL.L(7578), ToolGroup1Tool5ImageIndex, new ToolClickEventHandler(this.OnDiffSolids)));
 
 				ToolsData toolGroup2 = CreateToolsGroup(A.CLL.L(7609), A.CLL.L(7686), ToolGroup2ImageIndex);
 				CategorieData.CategoryTools.Add(toolGroup2);
-				toolGroup2.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7727), A.CLL.L(7804), ToolGroup2Tool1ImageIndex, new ToolClickEventHandler(this.ToolGroup2Tool1Click)));
-				toolGroup2.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7831), A.CLL.L(7908), ToolGroup2Tool2ImageIndex, new ToolClickEventHandler(this.ToolGroup2Tool2Click)));
-				toolGroup2.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7937), A.CLL.L(8014), ToolGroup2Tool3ImageIndex, new ToolClickEventHandler(this.ToolGroup2Tool3Click)));
+				toolGroup2.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7727), A.CLL.L(7804), ToolGroup2Tool1ImageIndex, new ToolClickEventHandler(this.OnMoveXYZ)));
+				toolGroup2.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7831), A.CLL.L(7908), ToolGroup2Tool2ImageIndex, new ToolClickEventHandler(this.OnMoveInPlane)));
+				toolGroup2.SubOrHowTools.Add(CreateToolsData(A.CLL.L(7937), A.CLL.L(8014), ToolGroup2Tool3ImageIndex, new ToolClickEventHandler(this.OnRotatePlane)));
 
 				ToolsData toolGroup3 = CreateToolsGroup(A.CLL.L(8047), A.CLL.L(8124), ToolGroup3ImageIndex);
 				CategorieData.CategoryTools.Add(toolGroup3);
-				toolGroup3.SubOrHowTools.Add(CreateToolsData(A.CLL.L(8155), A.CLL.L(8232), ToolGroup3Tool1ImageIndex, new ToolClickEventHandler(this.ToolGroup3Tool1Click)));
+				toolGroup3.SubOrHowTools.Add(CreateToolsData(A.CLL.L(8155), A.CLL.L(8232), ToolGroup3Tool1ImageIndex, new ToolClickEventHandler(this.OnCopyXYZ)));
 
 				PlugInMenuEntry fileMenuEntry = new PlugInMenuEntry(this, ResourceHelper.GetString(A.CLL.L(8259)), MenuCategories.File, SubMenuCategories.FilePlugIn, new MenuEntryEventHandler(this.FileMenuEntryClick));
 				plugInHost.MenuAddEntry(fileMenuEntry);
