@@ -40,24 +40,22 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				this.CreationCategorie();
 
 				// action if new MDIParent is open
-				this._plugInHost.MDIParentTool += new MDIParentToolEventHandler(this.RestoreCurrentCategorieImageList);
+				this._plugInHost.MDIParentTool += new MDIParentToolEventHandler(this.ToolClick);
 
 				// action vor printing
-				Application.PrintDocument.OnBeforePrintView += new PrintDocument.OnPrintViewEventHandler(this.RestoreCurrentCategorieImageList);
-				((System.Drawing.Printing.PrintDocument)Application.PrintDocument).BeginPrint += new System.Drawing.Printing.PrintEventHandler(RestoreCurrentCategorieImageList);
+				Application.PrintDocument.OnBeforePrintView += new PrintDocument.OnPrintViewEventHandler(this.L);
+				((System.Drawing.Printing.PrintDocument)Application.PrintDocument).BeginPrint += new System.Drawing.Printing.PrintEventHandler(L);
 			
 				// if the Printing Window is open wie restore our current category
-				Application.DocManager.ActiveViewChanged += new ViewEventHandler(this.RestoreCurrentCategorieImageList);
+				Application.DocManager.ActiveViewChanged += new ViewEventHandler(this.ActivatedView);
 
 				Application.DocManager.ActiveDocumentChanged += new DocumentEventHandler(this.CallActiveDocumentChanged);
 
-				// the plug-in's view, document and tool handlers (IPlugIn members of another version)
-				Application.DocManager.ActiveViewChanged += new ViewEventHandler(this.ActivatedView);
+				// the plug-in's document-closed handler (an IPlugIn member of another version)
 				Application.DocManager.DocumentClosed += new DocumentEventHandler(this.ClosedDocument);
-				this._plugInHost.MDIParentTool += new MDIParentToolEventHandler(this.ToolClick);
 
 				// if the ActiveWindow has Changed
-				Application.DocManager.ViewCreated += new ViewEventHandler(this.CreationCategorie);
+				Application.DocManager.ViewCreated += new ViewEventHandler(this.ViewIndexChanged);
 
 				// find out if a transform-tool will clicked
 				Document.CallTransformTool += new TransformEventHandler(this.RestoreCurrentCategorieImageList);
@@ -67,16 +65,16 @@ namespace Brivelin.PlugIns.PsiTherm3D
 
 				// The category image list is restored before writing and after loading. The cursor
 				// image is saved after writing and before closing.
-				Application.DocManager.DocumentWriting +=new DocumentCancelEventHandler(this.RestoreCurrentCategorieImageList);
+				Application.DocManager.DocumentWriting +=new DocumentCancelEventHandler(this.L);
 			
-				Application.DocManager.DocumentLoaded +=new DocumentEventHandler(this.RestoreCurrentCategorieImageList);
+				Application.DocManager.DocumentLoaded +=new DocumentEventHandler(this.L);
 
-				Application.DocManager.DocumentWritten += new DocumentEventHandler(this.SaveCurrentCategoryCursorImage);
+				Application.DocManager.DocumentWritten += new DocumentEventHandler(this.M);
 
-				Application.DocManager.DocumentClosing +=new DocumentCancelEventHandler(this.SaveCurrentCategoryCursorImage);
+				Application.DocManager.DocumentClosing +=new DocumentCancelEventHandler(this.M);
 
 				// create a PropertyDialog
-				BaseProperties.AddingDialogPages += new CyGUI.Base.AddDialogPagesEventHandler(this.CreationPropertyDialog);
+				BaseProperties.AddingDialogPages += new CyGUI.Base.AddDialogPagesEventHandler(this.OnAddDialogPages);
 
 				AECPlus.AECEvents.OnLineStyleChange += new AECPlus.AECEvents.OnLineStyleChangeEventHandler(this.OnLineStyleChange);
 				#endregion
@@ -303,7 +301,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 
 				#region menu and category
 
-				PlugInMenuEntry psiThermMenuEntry = new PlugInMenuEntry(this, ResourceHelper.GetString(A.CLL.L(1453)), MenuCategories.Help, SubMenuCategories.HelpPlugIn, new MenuEntryEventHandler(this.HelpMenuEntryClick));
+				PlugInMenuEntry psiThermMenuEntry = new PlugInMenuEntry(this, ResourceHelper.GetString(A.CLL.L(1453)), MenuCategories.Help, SubMenuCategories.HelpPlugIn, new MenuEntryEventHandler(this.HelpTopics));
 				plugInHost.MenuAddEntry(psiThermMenuEntry);
 
 				// our category with all tools
@@ -487,10 +485,10 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				CategorieData.CategoryTools.Add(toolGroup3);
 				toolGroup3.SubOrHowTools.Add(CreateToolsData(A.CLL.L(8155), A.CLL.L(8232), ToolGroup3Tool1ImageIndex, new ToolClickEventHandler(this.OnCopyXYZ)));
 
-				PlugInMenuEntry fileMenuEntry = new PlugInMenuEntry(this, ResourceHelper.GetString(A.CLL.L(8259)), MenuCategories.File, SubMenuCategories.FilePlugIn, new MenuEntryEventHandler(this.FileMenuEntryClick));
+				PlugInMenuEntry fileMenuEntry = new PlugInMenuEntry(this, ResourceHelper.GetString(A.CLL.L(8259)), MenuCategories.File, SubMenuCategories.FilePlugIn, new MenuEntryEventHandler(this.M));
 				plugInHost.MenuAddEntry(fileMenuEntry);
 
-				PlugInMenuEntry extrasMenuEntry = new PlugInMenuEntry(this, ResourceHelper.GetString(A.CLL.L(8304)), MenuCategories.Extras, SubMenuCategories.ExtrasPlugIn, new MenuEntryEventHandler(this.ExtrasMenuEntryClick));
+				PlugInMenuEntry extrasMenuEntry = new PlugInMenuEntry(this, ResourceHelper.GetString(A.CLL.L(8304)), MenuCategories.Extras, SubMenuCategories.ExtrasPlugIn, new MenuEntryEventHandler(this.L));
 				plugInHost.MenuAddEntry(extrasMenuEntry);
 
 				#endregion
@@ -504,7 +502,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				ProjectStartCategorie projectStartCategorie = new ProjectStartCategorie(ResourceHelper.GetString("PsiTherm3D.ProjectStartCategorieTitelLabel"), 20, true);
 
 				// Opening the start-page entry is handled by OpenBrowserWindow.
-				projectStartCategorie.projectStartCategorieEventHandler+=new ProjectStartCategorieEventHandler(this.OpenBrowserWindow);
+				projectStartCategorie.projectStartCategorieEventHandler+=new ProjectStartCategorieEventHandler(this.RunProjectStartCategory);
 
 				plugInHost.AddProjectStartCategorie(projectStartCategorie);
 
