@@ -178,7 +178,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         /// </summary>
         private void L(DocumentEventArgs L)
         {
-            PsiCollisionElement psiCollisionElement = aae();
+            PsiCollisionElement psiCollisionElement = GetOrCreatePsiCollisionElement();
             // This stays true unless some section view lacked a plotter and was redrawn. It then
             // becomes the argument to SetModified at the end.
             bool withSolidGeometry = true;
