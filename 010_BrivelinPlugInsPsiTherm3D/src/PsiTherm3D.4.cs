@@ -396,7 +396,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				// A document with no internal foil, or an internal foil with no
 				// PsiDetail3DElement, adds no detail lines. The roof guide lines below are still
 				// added.
-				BFoilInternal bfoilInternal = GetInternalFoil(document);
+				BFoilInternal bfoilInternal = ThermalViewFoilof(document);
 				bool flag = bfoilInternal != null;
 				if (flag)
 				{

@@ -192,7 +192,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
                 // Opening the section view requires a valid licence. CheckLicense(true) handles
                 // the user feedback, and this method just stops.
-                if (!CheckLicense(true))
+                if (!L(true))
                 {
                     return;
                 }
@@ -207,7 +207,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             try
             {
-                if (!CheckLicense(true))
+                if (!L(true))
                 {
                     return;
                 }
@@ -415,7 +415,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 return;
             }
 
-            if (!CheckLicense(true))
+            if (!L(true))
             {
                 return;
             }
@@ -509,7 +509,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 {
                     return;
                 }
-                if (!CheckLicense(true))
+                if (!L(true))
                 {
                     return;
                 }
@@ -586,7 +586,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
                 return;
             }
-            if (!CheckLicense(true))
+            if (!L(true))
             {
                 return;
             }
@@ -736,7 +736,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             // Both overloads return the detail found on the internal foil of a document, or null
             // when that foil or its detail is missing. This one uses the active document.
-            BFoilInternal internalFoilPsiDetail = FindOtherFoil(Application.ActiveDocument);
+            BFoilInternal internalFoilPsiDetail = ThermalViewFoilof(Application.ActiveDocument);
             if (internalFoilPsiDetail  != null)
             {
                     PsiDetail3DElement psiDet = PsiDetail3DElement.Find(internalFoilPsiDetail);
@@ -749,7 +749,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         }
         internal PsiDetail3DElement FindPsiDetail(Document document)
         {
-            BFoilInternal internalFoilPsiDetail = FindOtherFoil(document);
+            BFoilInternal internalFoilPsiDetail = ThermalViewFoilof(document);
             if (internalFoilPsiDetail != null)
             {
                 PsiDetail3DElement psiDet = PsiDetail3DElement.Find(internalFoilPsiDetail);
