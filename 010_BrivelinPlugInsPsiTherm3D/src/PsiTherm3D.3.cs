@@ -71,7 +71,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 					}
 
 
-					PsiDetail3DElement psiThermElement = ActiveSelectedEolProjektElement();
+					PsiDetail3DElement psiThermElement = GetActivePsiDetail3DElement();
 					if (psiThermElement != null)
 					{
 						bu.SetPsiDetailPropertiesReference(psiThermElement.DetailProps, e.View);
@@ -413,7 +413,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
 				// The main control is created lazily on the first tool click before any tool
 				// handler can use it.
-				if (bu == null) InitializeMainControl();
+				if (bu == null) CreatePsiTherm3DCtrlForm();
 
                 // Only left button clicks are handled; other event types and buttons are ignored.
                 if ((e.typ == eMDIParentToolEventHandlerTyp.ToolClick) && (e.button == MouseButtons.Left))

@@ -37,7 +37,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         /// <summary>Demo time.</summary>
         private int tm;
         /// <summary>The plug-in's main control (calculation options panel).</summary>
-        private PsiTherm3DMainCrtl bu;
+        private static PsiTherm3DMainCrtl bu;
 
         private CategoryToolsData CategorieData;
         private readonly List<ToolsData> DetailToolsList = new List<ToolsData>();

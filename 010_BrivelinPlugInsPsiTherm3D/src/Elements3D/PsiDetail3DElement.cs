@@ -285,7 +285,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 		/// Runs the heat-flow calculation in the calculation protocol window; true when the
 		/// detail then holds the heat flows.
 		/// </summary>
-		public bool CalculateHeatFlow(bool showProtocol)
+		public bool CalculateHeatFlow(bool showProtocol = true)
 		{
 			using (PsiTherm3DCalcProtocol dlg = new PsiTherm3DCalcProtocol(this))
 			{
