@@ -350,7 +350,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             get
             {
-                return bv;
+                return boundary4108Table;
             }
         }
 
