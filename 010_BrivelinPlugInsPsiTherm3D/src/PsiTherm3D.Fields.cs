@@ -39,7 +39,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         /// <summary>The plug-in's main control (calculation options panel).</summary>
         private static PsiTherm3DMainCrtl bu;
 
-        /// <summary>The boundary table (data\\PsiVal.xml), loaded at the start.</summary>
+        /// <summary>The boundary table (data\PsiVal.xml), loaded at the start.</summary>
         private static Elements3D.Boundarys.Boundary4108Table3D boundary4108Table;
 
         private CategoryToolsData CategorieData;
