@@ -121,7 +121,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                         {
                             Tool cpFactorUTool =
                                 new ToolColorBar(
-                                    Plot2DElement.FindPlot2DUElement((BFoil)bu.TheViewRef.ViewMap.ViewFoil),
+                                    Plot2DElement.GetPlotData2DFromFoil((BFoil)bu.TheViewRef.ViewMap.ViewFoil),
                                     activeView, ResourceHelper.GetString("t_facorU"),
                                     Tool.ExclusiveMode.StayOn);
                             activeView.Document.ToolStack.Push(cpFactorUTool, true);

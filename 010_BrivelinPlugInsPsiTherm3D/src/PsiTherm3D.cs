@@ -446,19 +446,19 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				ToolsData colorBarTools = CreateToolsGroup(A.CLL.L(6180), A.CLL.L(6257), ColorBarImageIndex);
 				colorBarTools.AttachToBaseObjectType(typeof(Elements3D.ColorBar.ColorBar3DElement), 0);
 				legendTools.SubOrHowTools.Add(colorBarTools);
-				ToolsData colorBarTool = CreateToolsData(A.CLL.L(6292), A.CLL.L(6369), ColorBarImageIndex, new ToolClickEventHandler(this.ColorBarToolClick));
+				ToolsData colorBarTool = CreateToolsData(A.CLL.L(6292), A.CLL.L(6369), ColorBarImageIndex, new ToolClickEventHandler(Plot2DFactorUTool_OnToolClicked));
 				PrintToolsList.Add(colorBarTool);
 				colorBarTools.SubOrHowTools.Add(colorBarTool);
 
 				ToolsData materialLegendTools = CreateToolsGroup(A.CLL.L(6400), A.CLL.L(6477), MaterialLegendImageIndex);
 				materialLegendTools.AttachToBaseObjectType(typeof(Elements3D.MaterialLegend.MaterialLegend3DElement), 0);
 				legendTools.SubOrHowTools.Add(materialLegendTools);
-				materialLegendTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(6512), A.CLL.L(6589), MaterialLegendImageIndex, new ToolClickEventHandler(this.MaterialLegendToolClick)));
+				materialLegendTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(6512), A.CLL.L(6589), MaterialLegendImageIndex, new ToolClickEventHandler(Plot2DHeatFlowTool_OnToolClicked)));
 
 				ToolsData boundaryLegendTools = CreateToolsGroup(A.CLL.L(6642), A.CLL.L(6719), BoundaryLegendImageIndex);
 				boundaryLegendTools.AttachToBaseObjectType(typeof(Elements3D.BoundaryLegend.BoundaryLegend3DElement), 0);
 				legendTools.SubOrHowTools.Add(boundaryLegendTools);
-				boundaryLegendTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(6754), A.CLL.L(6831), BoundaryLegendImageIndex, new ToolClickEventHandler(this.BoundaryLegendToolClick)));
+				boundaryLegendTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(6754), A.CLL.L(6831), BoundaryLegendImageIndex, new ToolClickEventHandler(Plot2DTemperatureTool_OnToolClicked)));
 				// The whole legend group goes into PrintToolsList after its subgroups are filled.
 				// Of the tools inside it, only the color bar tool is added separately.
 				PrintToolsList.Add(legendTools);
