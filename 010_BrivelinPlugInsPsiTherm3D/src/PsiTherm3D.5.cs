@@ -37,7 +37,6 @@ using System.Xml.Serialization;
 using Brivelin.CySolid;
 using Brivelin.CyGUI;
 using System.Drawing.Imaging;
-using combit.ListLabel23.DataProviders;
 using DortaRo.Common;
 using DortaRo.Elements.SolidTools;
 using System.Diagnostics;
