@@ -13,12 +13,7 @@ using DortaRo.Common.Tools;
 using DortaRo.Elements.BarTools;
 using DortaRo.Elements.Edit;
 using DortaRo.Elements.MoveAndCopy;
-using DortaRo.Common.Toolbox;
 using DortaRo.Elements.BarElements;
-using DortaRo.Elements.ElementSelectionFilters;
-using DortaRo.Elements.TriangleService;
-using DortaRo.Elements.SolidElements;
-using DortaRo.LinksAPI.SimpleAPI;
 using DortaRo;
 using DortaRo.Elements;
 
@@ -38,10 +33,8 @@ using Brivelin.CySolid;
 using Brivelin.CyGUI;
 using System.Drawing.Imaging;
 using DortaRo.Common;
-using DortaRo.Elements.SolidTools;
 using System.Diagnostics;
 using Brivelin.CyMath;
-using DortaRo.Elements.AreaElements;
 using Brivelin.MeltaBex;
 using System.Runtime.InteropServices;
 

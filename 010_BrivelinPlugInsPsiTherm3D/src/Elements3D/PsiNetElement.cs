@@ -7,7 +7,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
-using DortaRo.Structs;
 using DraraLio.Fem2DHeat.Plot;
 using Brivelin.PlugIns.PsiTherm3D.V2D;
 using System;

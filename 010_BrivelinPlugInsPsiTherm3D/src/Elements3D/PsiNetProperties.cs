@@ -5,7 +5,6 @@ using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
-using DortaRo.Structs;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 {

@@ -4,8 +4,6 @@ using System.Linq;
 using System.Drawing;
 
 using DortaRo.Common.Tools;
-using DortaRo.CadSui.ToolLineSinks;
-using DortaRo.CadSui.ToolPointSinks;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Views;

@@ -12,8 +12,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyCore;
 
-using DortaRo.Core;
-using DortaRo.Operations;
 using DortaRo.Elements;
 
 

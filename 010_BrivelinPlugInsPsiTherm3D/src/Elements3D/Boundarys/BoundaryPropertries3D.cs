@@ -283,7 +283,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 
 			if (tgt == null)
 			{
-				throw new CyUtil.BaseArgumentException(HeatLossManager3D.SN, "destination");
+				throw new CyUtil.BaseArgumentException(ResourceHelper.GetString("CyCore.RefBaseObject.UI.IncorrectType"), "destination");
 			}
 
 			// Set the data of our base object.

@@ -95,7 +95,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 
 			if (tgt == null)
 			{
-				throw new CyUtil.BaseArgumentException(DortaRo.MeTerm3D.ConstantSlabMethods.SN, "destination");
+				throw new CyUtil.BaseArgumentException(ResourceHelper.GetString("CyCore.RefBaseObject.UI.IncorrectType"), "destination");
 			}
 
 			// Set the data of our base object.
@@ -123,7 +123,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 
 			if (src == null)
 			{
-				throw new CyUtil.BaseArgumentException(DortaRo.MeTerm3D.ConstantSlabMethods.SN, "source");
+				throw new CyUtil.BaseArgumentException(ResourceHelper.GetString("CyCore.RefBaseObject.UI.IncorrectType"), "source");
 			}
 
 			// Set the data of our base object.

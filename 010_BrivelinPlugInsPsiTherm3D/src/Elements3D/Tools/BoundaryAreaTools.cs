@@ -19,7 +19,6 @@ using DortaRo.Common;
 using DortaRo.Common.Tools;
 using DortaRo.Elements;
 using DortaRo.Elements.SlabElements;
-using DortaRo.Cursors;
 
 using Application = Brivelin.CyCore.Application;
 

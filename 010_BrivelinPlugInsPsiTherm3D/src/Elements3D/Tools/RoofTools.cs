@@ -16,7 +16,6 @@ using Brivelin.PrilaZo;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
 using DortaRo.Common.Tools;
-using DortaRo.Cursors;
 using DortaRo.Elements.SlabElements;
 using GarmeZo;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
