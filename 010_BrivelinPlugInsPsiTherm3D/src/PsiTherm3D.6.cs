@@ -249,7 +249,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                     case (TransformEventArgs.eTransformtype.Move):
                         Tool3DMoveXYZ tl3DMoveXYZ = new Tool3DMoveXYZ(2, e.Objects, Brivelin.CyCore.Application.ActiveDocument,
                                             Brivelin.CyCore.Application.ActiveFoil, CLL.L(12787), null, Tool.ExclusiveMode.StayOn);
-                        tl3DMoveXYZ.OnAddGuides += new Brivelin.DortaRo.Common.Tools.CadTool3dUniversal.OnAddGuidesEventHandler(AfterCloneHydrophTool);
+                        tl3DMoveXYZ.OnAddGuides += new DortaRo.Common.Tools.CadTool3dUniversal.OnAddGuidesEventHandler(AfterCloneHydrophTool);
                         Brivelin.CyCore.Application.ActiveDocument.ToolStack.Push(tl3DMoveXYZ, true);
                         cloneTool = true;
                         break;
