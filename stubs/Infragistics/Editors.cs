@@ -165,6 +165,7 @@ namespace Infragistics.Win.UltraWinEditors
         public void EndInit() { }
         public new ComboEditorItems Items { get; }
         public ImageList ImageList { get; set; }
+        public EmbeddableElementDisplayStyle DisplayStyle { get; set; }
         public Color ImageTransparentColor { get; set; }
         public new DropDownStyle DropDownStyle
         {

@@ -6,6 +6,7 @@ namespace Infragistics.Win.Misc
 {
     public enum GroupBoxHeaderPosition { Default, TopOnBorder, TopInsideBorder, TopOutsideBorder, TopLeft, BottomOnBorder }
     public enum GroupBoxViewStyle { Default, Office2003, Office2007, Office2010, XP, VisualStudio2005 }
+    public enum GroupBoxCaptionAlignment { Default, Near, Center, Far }
 
     /// <summary>A group box with a header text; header position and view style are kept, the plain frame is drawn.</summary>
     public class UltraGroupBox : GroupBox, System.ComponentModel.ISupportInitialize
@@ -14,6 +15,7 @@ namespace Infragistics.Win.Misc
         public void EndInit() { }
         public GroupBoxHeaderPosition HeaderPosition { get; set; }
         public GroupBoxViewStyle ViewStyle { get; set; }
+        public GroupBoxCaptionAlignment CaptionAlignment { get; set; }
         public GroupBoxBorderStyle BorderStyle { get; set; }
         public Appearance Appearance { get; set; } = new Appearance();
         public bool SupportThemes { get; set; }

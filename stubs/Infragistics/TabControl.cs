@@ -9,6 +9,8 @@ namespace Infragistics.Win.UltraWinTabs
     public enum TabCloseButtonLocation { None, HeaderArea, Tab }
     public enum TabCloseButtonAlignment { Left, Right }
     public enum TabLayoutStyle { SingleRowAutoSize, SingleRowFixed, SingleRowSizeToFit, MultiRowAutoSize, ScrollingWithAllTabsWithinBounds }
+    public enum ScrollArrowStyle { Default, Standard, VisualStudio }
+    [System.Flags] public enum ScrollButtonTypes { None = 0, NextItem = 1, PreviousItem = 2, NextPage = 4, PreviousPage = 8 }
 }
 
 namespace Infragistics.Win.UltraWinTabControl
@@ -108,6 +110,8 @@ namespace Infragistics.Win.UltraWinTabControl
         public bool UseAppStyling { get; set; }
         public Margins TabPageMargins { get; } = new Margins();
         public DefaultableBoolean ShowButtonSeparators { get; set; }
+        public UltraWinTabs.ScrollArrowStyle ScrollArrowStyle { get; set; }
+        public UltraWinTabs.ScrollButtonTypes ScrollButtonTypes { get; set; }
         public event SelectedTabChangedEventHandler SelectedTabChanged;
         public event SelectedTabChangingEventHandler SelectedTabChanging;
         public event ActiveTabChangedEventHandler ActiveTabChanged;

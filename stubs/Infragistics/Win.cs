@@ -11,6 +11,7 @@ namespace Infragistics.Win
     public enum UIElementBorderStyle { Default, None, Solid, Inset, InsetSoft, Raised, RaisedSoft, Rounded1, Rounded4, RoundedSolid, Dotted, Dashed, TwoColor }
     public enum ScaleImage { Never, OnlyWhenNeeded, Always }
     public enum ToolTipDisplayStyle { Default, Standard, BalloonTip, Office2007 }
+    public enum EmbeddableElementDisplayStyle { Default, Standard, Office2007 }
     public enum ToolTipImage { Default, None, Info, Warning, Error }
     public enum HAlign { Default, Left, Center, Right }
     public enum VAlign { Default, Top, Middle, Bottom }
