@@ -14,7 +14,6 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
     using Brivelin.CyMath.Geo2D;
     using Brivelin.CyMath.Geo3D;
     using Brivelin.CyMath.Collections;
-    using Brivelin.CyMath.MTransformations;
     using Brivelin.PrilaZo;
     using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
     using Brivelin.PlugIns.PsiTherm3D.Printout;
