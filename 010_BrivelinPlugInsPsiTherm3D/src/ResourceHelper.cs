@@ -22,23 +22,43 @@ namespace Brivelin.PlugIns.PsiTherm3D
         public ResourceHelper()
         {}
 
+        // Resource keys the files name through this class (each key its own name).
+        public const string STR_SUPERSLABELEMENT = "STR_SUPERSLABELEMENT";
+        public const string STR_SUPERSLABELEMENT_UPPER = "STR_SUPERSLABELEMENT_UPPER";
+        public const string ERR_IS_NOT_OF_TYPE = "ERR_IS_NOT_OF_TYPE";
+
+        /// <summary>
+        /// The manifest name of a symbol picture, beside the other pictures ("Bmps.").
+        /// </summary>
+        public static string GetSymbolName(string name)
+        {
+            return "Bmps." + name;
+        }
+
         public static Bitmap LoadBitmap(string name)
         {
             // Bitmaps are looked up as manifest resources under the PsiTherm3D type's namespace
-            // with a "Bmps." prefix; an unknown name throws.
-            return new Bitmap(typeof(PsiTherm3D), "Bmps." + name);
+            // with a "Bmps." prefix; a picture the sources do not hold gives a blank placeholder.
+            try
+            {
+                return new Bitmap(typeof(PsiTherm3D), "Bmps." + name);
+            }
+            catch
+            {
+                return new Bitmap(16, 16);
+            }
         }
 
         public static Bitmap LoadBitmap(string name, int size)
         {
             // Scales the loaded image to a square of the given size. The intermediate bitmap is
             // not disposed.
-            return new Bitmap(new Bitmap(typeof(PsiTherm3D), "Bmps." + name), size, size);
+            return new Bitmap(LoadBitmap(name), size, size);
         }
 
         public static Bitmap LoadBitmap(string name, int sizeX, int sizeY)
         {
-            return new Bitmap(new Bitmap(typeof(PsiTherm3D), "Bmps." + name), sizeX, sizeY);
+            return new Bitmap(LoadBitmap(name), sizeX, sizeY);
         }
 
         public static string GetString(string name)
