@@ -684,7 +684,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                             if (viewMap != null)
                             {
                                 BGroup foil = viewMap.ViewFoil;
-                                Plot2DElement plot2d = Plot2DElement.FindPlotterInFoil(foil.BaseObjectList);
+                                Plot2DElement plot2d = Plot2DElement.GetPlotData2DFromList(foil.BaseObjectList);
                                 if (plot2d != null)
                                 {
                                     plot2d.SynchIsoCount(viewMap.ViewMan2D);

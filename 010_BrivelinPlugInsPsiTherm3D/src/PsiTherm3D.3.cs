@@ -60,7 +60,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 					if ((e.View.ViewMap.ViewMan.ViewManKey == VIEMAN_PERSPECTIVE_GUID) ||
 						(e.View.ViewMap.ViewMan.ViewManKey == VIEMAN_SECTIONVIEW_GUID))
 					{
-						Plot2DElement plotElementOfView = Plot2DElement.YL((BFoil)e.View.ViewMap.ViewFoil);
+						Plot2DElement plotElementOfView = Plot2DElement.GetPlotData2DFromFoil((BFoil)e.View.ViewMap.ViewFoil);
 						if (plotElementOfView != null)
 						{
 							if (plotElementOfView.Plot2DProps == null)

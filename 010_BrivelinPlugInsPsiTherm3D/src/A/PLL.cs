@@ -1113,7 +1113,7 @@ namespace A
                     if (!(bView2D.View == null) && (bView2D.View.ViewMap.ViewMan).Equals(viewMan))
                     {
                         result =
-                            Plot2DElement.YL(
+                            Plot2DElement.GetPlotData2DFromFoil(
                                 (bView2D.View.ViewMap as ViewMap2D).
                                     ViewFoil);
 

@@ -180,7 +180,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 		public override Poly2 GetPoly2D(ViewMan2D viewMan)
 		{
 			// Passes null when the parent is not a Plot2DElement.
-			return Plot2DElement.YL(viewMan, this.Parent as Plot2DElement);
+			return (this.Parent as Plot2DElement)?.GetPoly2D(viewMan);
 		}
 		#endregion
 

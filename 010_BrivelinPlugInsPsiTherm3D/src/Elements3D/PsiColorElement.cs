@@ -202,7 +202,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 		{
 			// The outline comes from the parent plot; null is passed when the parent is not a
 			// Plot2DElement.
-			return Plot2DElement.YL(viewMan, this.Parent as Plot2DElement);
+			return (this.Parent as Plot2DElement)?.GetPoly2D(viewMan);
 		}
 		#endregion
 

@@ -478,7 +478,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
         {
             // The outline comes from the parent plot. A parent that is not a Plot2DElement is
             // passed on as null.
-            return Plot2DElement.YL(viewMan, Parent as Plot2DElement);
+            return (Parent as Plot2DElement)?.GetPoly2D(viewMan);
         }
 
         //----------------------------------------

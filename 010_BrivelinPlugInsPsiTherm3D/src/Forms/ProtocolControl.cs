@@ -443,7 +443,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         PsiDetail3DProperties tempPsiDetail3DProps = (currentDetail.DetailProps.Clone() as PsiDetail3DProperties);
         
         Plot2DProperties tempPlot2DProps = null;
-        Plot2DElement plot2DElement = Plot2DElement.FindFirst(currentViewMap2D.ViewFoil.BaseObjectList);
+        Plot2DElement plot2DElement = Plot2DElement.GetPlotData2DFromList(currentViewMap2D.ViewFoil.BaseObjectList);
         if (plot2DElement != null)
         {
           // Without a Plot2DElement on the foil, a default property set is made so the later

@@ -639,8 +639,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         if (theView.ViewMap.ViewMan.ViewManKey == PsiTherm3D.VIEMAN_PERSPECTIVE_GUID ||
             theView.ViewMap.ViewMan.ViewManKey == PsiTherm3D.VIEMAN_SECTIONVIEW_GUID)
         {
-          if (Plot2DElement.FindPlot2DElement(theView.ViewMap.ViewFoil) != null)
-            this.m_Plot2DViewProps = Plot2DElement.FindPlot2DElement(theView.ViewMap.ViewFoil).Plot2DProps;
+          if (Plot2DElement.GetPlotData2DFromFoil(theView.ViewMap.ViewFoil) != null)
+            this.m_Plot2DViewProps = Plot2DElement.GetPlotData2DFromFoil(theView.ViewMap.ViewFoil).Plot2DProps;
         }
         this.m_PsiDetailProps = psiProps;
         this.m_TheView = theView;

@@ -223,7 +223,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Printout {
                     PerspectiveView perspectiveItem = new PerspectiveView();
 
                     // With no plot element in the view, IsoStepDistance keeps its default of 1.0.
-                    Plot2DElement pe = Plot2DElement.YL(((BGroup)item).BaseObjectList);
+                    Plot2DElement pe = Plot2DElement.GetPlotData2DFromList(((BGroup)item).BaseObjectList);
                     if(pe != null) {
                         perspectiveItem.IsoStepDistance = pe.Plot2DProps.DrawIsoStepDistance;
                     }

@@ -331,7 +331,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
                 // The row area starts one column-header height below the top edge of the box,
                 // leaving that band for the heading row.
                 Vector2 topLeft = new Vector2(this.Pos.x - num, this.Pos.y + legendProps.Height * 0.5 - legendProps.ColumnHeaderSize);
-                Plot2DElement plot2Ds = Plot2DElement.GetPlot2DS(this.Foil);
+                Plot2DElement plot2Ds = Plot2DElement.GetPlotData2DFromFoil(this.Foil);
                 // The legend is drawn only when the foil has a 2D plot element whose settings ask
                 // for it; otherwise nothing is inserted for this element.
                 if (plot2Ds == null || !plot2Ds.Plot2DProps.DrawBoundaryLegend)
@@ -533,7 +533,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
             try
             {
                 flag = doc.DisableAllViewMans(ViewManEnableToggleFlags.Plot2D | ViewManEnableToggleFlags.View2D);
-                Plot2DElement asPlot2D = Plot2DElement.GetAsPlot2D(objList);
+                Plot2DElement asPlot2D = Plot2DElement.GetPlotData2DFromList(objList);
                 if (asPlot2D != null)
                 {
                     IIBaseObjectEnumerator enumerator = objList.GetEnumerator();

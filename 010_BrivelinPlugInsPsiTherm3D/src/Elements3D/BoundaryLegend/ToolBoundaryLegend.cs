@@ -139,7 +139,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
 					return;
 				}
 
-				Plot2DElement sp = Plot2DElement.GetPlot2DElement(currentFoil);
+				Plot2DElement sp = Plot2DElement.GetPlotData2DFromFoil(currentFoil);
 				// Without a plot element on the foil the legend is not placed at all.
 				if (sp == null || sp.Plot2DProps == null) return;
 				if (!sp.Plot2DProps.DrawBoundaryLegend) sp.Plot2DProps.DrawBoundaryLegend = true;

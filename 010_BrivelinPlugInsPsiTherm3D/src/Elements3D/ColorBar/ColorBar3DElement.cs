@@ -187,7 +187,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
 
             Vector2 startPoint = new Vector2(Pos.x - pr.Width*0.5, Pos.y + pr.Height*0.5);
 
-            Plot2DElement plel = Plot2DElement.YL(Foil);
+            Plot2DElement plel = Plot2DElement.GetPlotData2DFromFoil(Foil);
             if(plel == null && ownPlot == null)
             {
                 YL(visu, pr, startPoint);
@@ -273,7 +273,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
 
         private void OL(ViewMan2D visu)
         {
-            Plot2DElement plel = Plot2DElement.YL(Foil);
+            Plot2DElement plel = Plot2DElement.GetPlotData2DFromFoil(Foil);
             if(plel == null && ownPlot == null)
             {
                 return;
@@ -380,7 +380,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
                 {
                     return;
                 }
-                Plot2DElement psielem = Plot2DElement.YL(Foil);
+                Plot2DElement psielem = Plot2DElement.GetPlotData2DFromFoil(Foil);
                 if (psielem == null)
                 {
                     return;
@@ -517,7 +517,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
             base.OnReconstructReferences();
             // After loading, the parent link is re-established to the plot found on the element's
             // foil.
-            ParentObj = Plot2DElement.YL(Foil);
+            ParentObj = Plot2DElement.GetPlotData2DFromFoil(Foil);
 
         }
         #endregion

@@ -751,7 +751,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
 
                 // A bar is placed only on a layer that has a plot with properties, and the plot's
                 // colour-bar drawing is switched on if it was off.
-                Plot2DElement plot2DElement = Plot2DElement.Find(foil.BaseObjectList);
+                Plot2DElement plot2DElement = Plot2DElement.GetPlotData2DFromList(foil.BaseObjectList);
                 if (plot2DElement == null || plot2DElement.Plot2DProps == null)
                     return;
 

@@ -197,7 +197,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
       Vector2 origin = new Vector2(this.Pos.x - width, Pos.y + props.Height * 0.5 - props.ColumnHeaderSize);
 
       PsiDetail3DElement psiDetail = PsiTherm3D.GetActivePsiDetail3DElement();
-      Plot2DElement plotElement = Plot2DElement.YL(this.Foil);
+      Plot2DElement plotElement = Plot2DElement.GetPlotData2DFromFoil(this.Foil);
       if (psiDetail == null || null == plotElement)
       {
         return;

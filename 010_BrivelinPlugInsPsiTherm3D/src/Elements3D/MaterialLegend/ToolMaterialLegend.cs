@@ -148,7 +148,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
                     return;
                 }
 
-                Plot2DElement plotEle = Plot2DElement.FindPlot2DElement3DFirst( viewFoil );
+                Plot2DElement plotEle = Plot2DElement.GetPlotData2DFromFoil( viewFoil );
                 if( plotEle == null || plotEle.Plot2DProps == null )
                     return;
 

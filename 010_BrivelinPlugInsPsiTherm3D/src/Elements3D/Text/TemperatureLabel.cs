@@ -314,7 +314,7 @@ public class TemperatureLabel : BChildText
 				return;
 
 			//find parent
-			Plot2DElement ppe = Plot2DElement.FindAncestorOrSelf(items);
+			Plot2DElement ppe = Plot2DElement.GetPlotData2DFromList(items);
 
 			// Every label found is moved under the one plot found for the whole set. Each is then
 			// removed and inserted again so its view drawings show the new text.

@@ -149,7 +149,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 							return Result.OnlyDxPrio;
 						}
 
-						Plot2DElement planarSectionObject = Plot2DElement.GetPlotter(currentViewMap.ViewFoil);
+						Plot2DElement planarSectionObject = Plot2DElement.GetPlotData2DFromFoil(currentViewMap.ViewFoil);
 
 						if(planarSectionObject != null)
 						{
@@ -184,7 +184,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 						IViewMapGeo slicedViewMap = currentViewMap as IViewMapGeo;
 						if(slicedViewMap != null)
 						{
-							m_PlanarLabelObject = Plot2DElement.GetPlotter(slicedViewMap.ViewFoil.BaseObjectList);
+							m_PlanarLabelObject = Plot2DElement.GetPlotData2DFromList(slicedViewMap.ViewFoil.BaseObjectList);
 						}
 
 						// A first point with no section plot under it cancels the label.
