@@ -18,6 +18,12 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
     public const byte FLAG_BOUNDARY_OUTSIDE = 1;
     public const byte FLAG_BOUNDARY_SUPER = 1 << 1;
 
+    /// <summary>Selection state of a face (its type byte): 0 when not selected.</summary>
+    public static class MacroSurfaceType
+    {
+      public const byte NotSelected = 0;
+    }
+
 
     public int[] indexList; // die bezieht sich auf die MacroMesh-Liste
     public byte type;

@@ -74,7 +74,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 
 		protected override void AddDefaultExtProperties(SlabNcBaseElement slabEle, SlabNcBaseProperties slabProps)
 		{
-			BoundaryAreaToolPolyOnPlane.CopyDataToEle(this.DefaultProps, slabEle, slabProps);
+			BoundaryAreaToolPolyOnPlane.AddExtProperties(this.DefaultProps, slabEle, slabProps);
 		}
 
 		/// <summary>
@@ -94,7 +94,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 		{
 			// Relies on DefaultProps[0] being the boundary properties added first in the
 			// constructor.
-			BoundaryAreaToolPolyOnPlane.CopyDataToEle(aec, this.DefaultProps[0] as BoundaryAreaProperties);
+			BoundaryAreaToolPolyOnPlane.CopyAreaProps(aec, this.DefaultProps[0] as BoundaryAreaProperties);
 		}
 
 		protected override Tool.Result ResetTool()
