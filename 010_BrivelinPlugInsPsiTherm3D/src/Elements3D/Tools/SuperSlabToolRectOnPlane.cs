@@ -63,7 +63,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
         }
         protected override void OnAfterInsertToDocument(CyAEC.Elements.AECElement aec)
         {
-            SuperSlabToolPoly.CreateNBarsForSuperslab(aec, DefaultProps[0] as SuperElement3DProperties);
+            SuperSlabToolPoly.CopyToElement(aec, DefaultProps[0] as SuperElement3DProperties);
         }
         protected override Tool.Result ResetTool()
         {

@@ -216,7 +216,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 								// work in.
 								System.Drawing.Point dcPoint = currentViewMap.WCtoDC(Points[0]);
 								m_startPoint = new Vector3(viewMap.CoordinateTransformation.DCtoViewManC(dcPoint));
-								TemperatureLabel.UpdateParams(m_PlanarLabelObject, m_startPoint, TextLabelProps, TextProps);
+								TemperatureLabel.UpdateItemText(m_PlanarLabelObject, m_startPoint, TextLabelProps, TextProps);
 
 								CursorTemperatureLabel cursor = this.cursor as CursorTemperatureLabel;
 								if(cursor != null)
