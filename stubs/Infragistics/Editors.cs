@@ -9,7 +9,7 @@ namespace Infragistics.Win
 {
     public enum GradientStyle { Default, None, Vertical, Horizontal, BackwardDiagonal, ForwardDiagonal, Elliptical, Rectangular, Circular, VerticalBump, HorizontalBump, GlassTop20, GlassTop37, GlassTop50 }
     public enum GradientAlignment { Default, Element, Client, Form, Container }
-    public enum UIElementButtonStyle { Default, Button, Button3D, Borderless, Flat, Office2003ToolbarButton, Office2003Toolbar, Office2007RibbonButton, PopupBorderless, Popup, ScenicRibbonButton, WindowsXPButton, WindowsVistaButton, Button3DOldStyle, FlatBorderless, PopupSoft, Office2010Button, Office2013Button, VisualStudio2005StandardToolbar }
+    public enum UIElementButtonStyle { Default, Button, Button3D, Borderless, Flat, Office2003ToolbarButton, Office2003Toolbar, Office2007RibbonButton, PopupBorderless, Popup, ScenicRibbonButton, WindowsXPButton, WindowsVistaButton, Button3DOldStyle, FlatBorderless, PopupSoft, Office2010Button, Office2013Button, VisualStudio2005StandardToolbar, VisualStudio2005Button }
     public enum DropDownStyle { Default, DropDown, DropDownList }
 
     /// <summary>One item of an option set or value list: a value with its display text.</summary>
@@ -20,6 +20,7 @@ namespace Infragistics.Win
         public object DataValue { get; set; }
         public string DisplayText { get; set; }
         public string ForceApplyResources { get; set; }
+        public object Tag { get; set; }
         /// <summary>The look of the item; its Image (an image list index or an Image) is drawn before the text.</summary>
         public Appearance Appearance { get; set; }
         public override string ToString() { return DisplayText ?? Convert.ToString(DataValue); }
@@ -49,12 +50,93 @@ namespace Infragistics.Win.UltraWinEditors
     /// <summary>A text box; its value is its text.</summary>
     public class UltraTextEditor : TextBox, System.ComponentModel.ISupportInitialize
     {
+        public UltraTextEditor() { ButtonsRight = new EditorButtonsCollection(this); }
         public void BeginInit() { }
         public void EndInit() { }
         public event EventHandler ValueChanged;
         public object Value { get { return Text; } set { Text = Convert.ToString(value); } }
         protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); ValueChanged?.Invoke(this, e); }
+        public bool ShowOverflowIndicator { get; set; }
+        /// <summary>The buttons at the right edge of the text box.</summary>
+        public EditorButtonsCollection ButtonsRight { get; }
+        public event BeforeEditorButtonDropDownEventHandler BeforeEditorButtonDropDown;
+        /// <summary>Closes the drop-downs of all its buttons.</summary>
+        public void CloseEditorButtonDropDowns() { foreach (EditorButtonBase b in ButtonsRight) (b as DropDownEditorButton)?.CloseUp(); }
+        internal bool OnBeforeDropDown(EditorButtonBase button)
+        {
+            var e = new BeforeEditorButtonDropDownEventArgs(button);
+            BeforeEditorButtonDropDown?.Invoke(this, e);
+            return !e.Cancel;
+        }
     }
+
+    /// <summary>A button of a text editor, shown as a small button inside its right edge.</summary>
+    public class EditorButtonBase
+    {
+        internal readonly Button Shown = new Button { Dock = DockStyle.Right, Width = 18, Text = "...", TabStop = false, Cursor = Cursors.Default };
+        public EditorButtonBase(string key) { Key = key; }
+        public string Key { get; set; }
+        public object Tag { get; set; }
+        public UltraTextEditor Editor { get; internal set; }
+    }
+
+    /// <summary>A button that drops its control down below the editor; closing it raises AfterCloseUp.</summary>
+    public class DropDownEditorButton : EditorButtonBase
+    {
+        private static readonly Dictionary<Control, DropDownEditorButton> owners = new Dictionary<Control, DropDownEditorButton>();
+        private Control control;
+        private ToolStripDropDown dropDown;
+        public DropDownEditorButton(string key) : base(key) { Shown.Text = "\u25BE"; Shown.Click += (s, e) => DropDown(); }
+        public Control Control
+        {
+            get { return control; }
+            set { if (control != null) owners.Remove(control); control = value; if (value != null) owners[value] = this; }
+        }
+        public event EditorButtonEventHandler AfterCloseUp;
+        /// <summary>The button whose drop-down shows the control.</summary>
+        public static DropDownEditorButton FromControl(Control control)
+        {
+            DropDownEditorButton button;
+            return control != null && owners.TryGetValue(control, out button) ? button : null;
+        }
+        public void DropDown()
+        {
+            if (control == null || Editor == null || !Editor.OnBeforeDropDown(this)) return;
+            dropDown = new ToolStripDropDown { AutoClose = true, Padding = Padding.Empty };
+            dropDown.Items.Add(new ToolStripControlHost(control) { AutoSize = false, Size = control.Size, Margin = Padding.Empty });
+            dropDown.Closed += (s, e) => { dropDown.Items.Clear(); dropDown = null; AfterCloseUp?.Invoke(this, new EditorButtonEventArgs(this)); };
+            dropDown.Show(Editor, new Point(0, Editor.Height));
+        }
+        public void CloseUp() { dropDown?.Close(); }
+    }
+
+    /// <summary>The buttons of an editor by index or key.</summary>
+    public class EditorButtonsCollection : List<EditorButtonBase>
+    {
+        private readonly UltraTextEditor owner;
+        internal EditorButtonsCollection(UltraTextEditor owner) { this.owner = owner; }
+        public EditorButtonBase this[string key] { get { return Find(b => b.Key == key); } }
+        public new void Add(EditorButtonBase button) { button.Editor = owner; base.Add(button); owner.Controls.Add(button.Shown); }
+    }
+
+    public class EditorButtonEventArgs : EventArgs
+    {
+        public EditorButtonEventArgs(EditorButtonBase button) { Button = button; }
+        public EditorButtonBase Button { get; }
+    }
+    public delegate void EditorButtonEventHandler(object sender, EditorButtonEventArgs e);
+
+    public class CancelableEditorButtonEventArgs : EditorButtonEventArgs
+    {
+        public CancelableEditorButtonEventArgs(EditorButtonBase button) : base(button) { }
+        public bool Cancel { get; set; }
+    }
+
+    public class BeforeEditorButtonDropDownEventArgs : CancelableEditorButtonEventArgs
+    {
+        public BeforeEditorButtonDropDownEventArgs(EditorButtonBase button) : base(button) { }
+    }
+    public delegate void BeforeEditorButtonDropDownEventHandler(object sender, BeforeEditorButtonDropDownEventArgs e);
 
     /// <summary>A combo box of the installed font families; its value is the chosen name.</summary>
     public class UltraFontNameEditor : ComboBox, System.ComponentModel.ISupportInitialize
@@ -75,17 +157,18 @@ namespace Infragistics.Win.UltraWinEditors
         protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); ValueChanged?.Invoke(this, e); }
     }
 
-    /// <summary>The items of an option set; adding or removing one rebuilds the radio buttons.</summary>
+    /// <summary>The items of an option set or value list; in an option set adding or removing one rebuilds the radio buttons.</summary>
     public class ValueListItemsCollection : List<ValueListItem>
     {
         private readonly UltraOptionSet owner;
         internal ValueListItemsCollection(UltraOptionSet owner) { this.owner = owner; }
-        public new void Add(ValueListItem item) { base.Add(item); owner.Rebuild(); }
+        public new int Add(ValueListItem item) { base.Add(item); owner?.Rebuild(); return Count - 1; }
         public ValueListItem Add(object dataValue, string displayText) { var i = new ValueListItem(dataValue, displayText); Add(i); return i; }
-        public new void AddRange(IEnumerable<ValueListItem> items) { base.AddRange(items); owner.Rebuild(); }
-        public new bool Remove(ValueListItem item) { bool r = base.Remove(item); owner.Rebuild(); return r; }
-        public void Remove(int index) { base.RemoveAt(index); owner.Rebuild(); }
+        public new void AddRange(IEnumerable<ValueListItem> items) { base.AddRange(items); owner?.Rebuild(); }
+        public new bool Remove(ValueListItem item) { bool r = base.Remove(item); owner?.Rebuild(); return r; }
+        public void Remove(int index) { base.RemoveAt(index); owner?.Rebuild(); }
     }
+
 
     /// <summary>A column of radio buttons, one per item; Value is the data value of the checked one.</summary>
     public class UltraOptionSet : Panel, System.ComponentModel.ISupportInitialize
@@ -214,5 +297,24 @@ namespace Infragistics.Win.UltraWinEditors
         public int MinValue { get { return Minimum; } set { Minimum = value; } }
         public int MaxValue { get { return Maximum; } set { Maximum = value; } }
         public object ValueObject { get { return Value; } set { Value = Convert.ToInt32(value); } }
+    }
+}
+
+namespace Infragistics.Win
+{
+    using Infragistics.Win.UltraWinEditors;
+
+    public enum ValueListSortStyle { None, Ascending, Descending }
+
+    /// <summary>The items a drop-down offers and how they are sorted.</summary>
+    public class ValueList
+    {
+        public ValueList() { ValueListItems = new ValueListItemsCollection(null); }
+        public ValueList(int key) : this() { }
+        public ValueListItemsCollection ValueListItems { get; }
+        public ValueListSortStyle SortStyle { get; set; }
+        public int SelectedIndex { get; set; } = -1;
+        public int DropDownListWidth { get; set; }
+        public int MaxDropDownItems { get; set; }
     }
 }

@@ -9,12 +9,12 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 {
     public enum ViewStyle { Default, Standard, Office2003, Office2007, VisualStudio2005, VisualStudio2008 }
 
-    public class TabGroupSettings { public TabCloseButtonLocation CloseButtonLocation { get; set; } }
-    public class TabSettings { public TabCloseButtonAlignment CloseButtonAlignment { get; set; } }
+    public partial class TabGroupSettings { public TabCloseButtonLocation CloseButtonLocation { get; set; } }
+    public partial class TabSettings { public TabCloseButtonAlignment CloseButtonAlignment { get; set; } }
 
     /// <summary>Shows each MDI child of the parent as a tab above the client area; picking a tab activates its child,
     /// which fills the client area.</summary>
-    public class UltraTabbedMdiManager : Component, ISupportInitialize
+    public partial class UltraTabbedMdiManager : Component, ISupportInitialize
     {
         private Form parent;
         private TabControl strip;
@@ -74,7 +74,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 namespace Infragistics.Win.UltraWinToolTip
 {
     /// <summary>Tool tips for the controls of one container, shown with a Windows Forms tool tip.</summary>
-    public class UltraToolTipManager : Component
+    public partial class UltraToolTipManager : Component
     {
         private readonly ToolTip tip = new ToolTip();
         public UltraToolTipManager() { }
@@ -83,5 +83,33 @@ namespace Infragistics.Win.UltraWinToolTip
         public ToolTipDisplayStyle DisplayStyle { get; set; }
         public ToolTipImage ToolTipImage { get; set; }
         public void SetToolTip(Control control, string text) { tip.SetToolTip(control, text); }
+        public Appearance Appearance { get; set; } = new Appearance();
+        private readonly Dictionary<Control, UltraToolTipInfo> infos = new Dictionary<Control, UltraToolTipInfo>();
+        /// <summary>The tool tip settings of a control, made on first use; its text shows on hover.</summary>
+        public UltraToolTipInfo GetUltraToolTip(Control control)
+        {
+            UltraToolTipInfo info;
+            if (!infos.TryGetValue(control, out info))
+            {
+                info = new UltraToolTipInfo(tip, control);
+                infos.Add(control, info);
+            }
+            return info;
+        }
+    }
+
+    /// <summary>The tool tip of one control: title and text go to the Windows Forms tool tip.</summary>
+    public class UltraToolTipInfo
+    {
+        private readonly ToolTip tip;
+        private readonly Control control;
+        private string text = string.Empty;
+        internal UltraToolTipInfo(ToolTip tip, Control control) { this.tip = tip; this.control = control; }
+        public string ToolTipTitle { get { return tip.ToolTipTitle; } set { tip.ToolTipTitle = value ?? string.Empty; } }
+        public string ToolTipText { get { return text; } set { text = value ?? string.Empty; tip.SetToolTip(control, text); } }
+        public string ToolTipTextFormatted { get { return text; } set { ToolTipText = value; } }
+        public ToolTipImage ToolTipImage { get; set; }
+        public Appearance Appearance { get; } = new Appearance();
+        public DefaultableBoolean Enabled { get; set; }
     }
 }

@@ -8,16 +8,16 @@ using System.Windows.Forms;
 namespace Infragistics.Win
 {
     public enum DefaultableBoolean { Default, True, False }
-    public enum UIElementBorderStyle { Default, None, Solid, Inset, InsetSoft, Raised, RaisedSoft, Rounded1, Rounded4, RoundedSolid, Dotted, Dashed, TwoColor }
+    public enum UIElementBorderStyle { Default, None, Solid, Inset, InsetSoft, Raised, RaisedSoft, Rounded1, Rounded4, RoundedSolid, Dotted, Dashed, TwoColor, Rounded4Thick }
     public enum ScaleImage { Never, OnlyWhenNeeded, Always }
     public enum ToolTipDisplayStyle { Default, Standard, BalloonTip, Office2007 }
     public enum EmbeddableElementDisplayStyle { Default, Standard, Office2007 }
-    public enum ToolTipImage { Default, None, Info, Warning, Error }
+    public enum ToolTipImage { Default, None, Info, Warning, Error, Custom }
     public enum HAlign { Default, Left, Center, Right }
     public enum VAlign { Default, Top, Middle, Bottom }
 
     /// <summary>Look of an element: colours and image. The image may be an Image, or a key/index into an image list.</summary>
-    public class Appearance
+    public partial class Appearance
     {
         public Appearance() { }
         public Appearance(string key) { Key = key; }
@@ -26,6 +26,8 @@ namespace Infragistics.Win
         public string ForceApplyResources { get; set; }
         public Color BackColor { get; set; } = Color.Empty;
         public Color BackColor2 { get; set; } = Color.Empty;
+        public Color BackColorDisabled { get; set; } = Color.Empty;
+        public Color BackColorDisabled2 { get; set; } = Color.Empty;
         public Color ForeColor { get; set; } = Color.Empty;
         public Color BorderColor { get; set; } = Color.Empty;
         public object Image { get; set; }
@@ -61,6 +63,26 @@ namespace Infragistics.Win
         public DefaultableBoolean Italic { get; set; }
         public string Name { get; set; }
         public float SizeInPoints { get; set; }
+        /// <summary>Bold as text ("True", "False" or "Default"), as designer resources give it.</summary>
+        public string BoldAsString
+        {
+            get { return Bold.ToString(); }
+            set { DefaultableBoolean b; Bold = Enum.TryParse(value, true, out b) ? b : DefaultableBoolean.Default; }
+        }
+    }
+
+    /// <summary>A part of a control for hit tests; GetAncestor walks up to the first element of a type.</summary>
+    public class UIElement
+    {
+        public UIElement(UIElement parent) { Parent = parent; }
+        public UIElement Parent { get; }
+        public virtual UIElement ElementFromPoint(Point point) { return this; }
+        public UIElement GetAncestor(Type type)
+        {
+            for (UIElement e = this; e != null; e = e.Parent)
+                if (type.IsInstanceOfType(e)) return e;
+            return null;
+        }
     }
 
     public class AppearancesCollection : List<Appearance> { }

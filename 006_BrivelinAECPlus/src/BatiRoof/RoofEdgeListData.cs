@@ -12,9 +12,9 @@ using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using GarmeZo;
-using Brivelin.AECPlus.Elements.Roof.Shapes;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
+using CyUtil = Brivelin.PrilaZo;
 
 namespace Brivelin.AECPlus.BatiRoof
 {
@@ -87,7 +87,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch(Exception ex)
             {
-                this.Log(  ex.StackTrace, LoggingType.BugFix );
+                this.Log(  ex.StackTrace, LoggingType.Debug );
                 // Exceptions are logged and reported only through the false return.
                 return false;
             }

@@ -1,15 +1,11 @@
 using System;
 using A;
 using GarmeZo;
-using Brivelin.CyAEC.Elements.Facade;
 using Brivelin.CyAEC.Elements.Roof;
-using Brivelin.CyCore.Displays.ObjectHandles;
-using Brivelin.CyCore.Solids.GeoCore;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
-using Brivelin.CyNcStruct.CncMachine;
 using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.PrilaZo;
 using Brivelin.AECPlus.Elements.Roof;
@@ -109,14 +105,14 @@ namespace Brivelin.AECPlus.BatiRoof
         {
             double num = 0.001;
             Vector3 vector = null;
-            Vector2 size = (ray.Tag as NL).ha.Size;
+            Vector2 size = (ray.Tag as PurlinPlacement).Purlin.Size;
             foreach (RayXYZ current in rays.Rays)
             {
                 if (!ray.Equals(current))
                 {
-                    Vector2 size2 = (current.Tag as NL).ha.Size;
+                    Vector2 size2 = (current.Tag as PurlinPlacement).Purlin.Size;
                     // Candidates must overlap this ray vertically. Each ray spans from Org.z down
-                    // by the y of its NL.ha.Size, with 0.001 slack on both bounds. Rays lying
+                    // by the y of its PurlinPlacement.ha.Size, with 0.001 slack on both bounds. Rays lying
                     // entirely above or below are not neighbours even if they meet in plan.
                     if (current.Org.z - size2.y <= ray.Org.z - num && current.Org.z + num >= ray.Org.z - size.y)
                     {
@@ -162,12 +158,12 @@ namespace Brivelin.AECPlus.BatiRoof
                 foreach (RayXYZ current in rays.Rays)
                 {
                     Vector3 end = current.End;
-                    NL nL = current.Tag as NL;
+                    PurlinPlacement nL = current.Tag as PurlinPlacement;
                     bool flag = false;
-                    RayXYZ neighbour = nL.he;
+                    RayXYZ neighbour = nL.FirstRay;
                     if (neighbour != null)
                     {
-                        // The neighbour stored in NL.he is used only if its End lies at this Org.
+                        // The neighbour stored in PurlinPlacement.he is used only if its End lies at this Org.
                         // Otherwise a matching ray is searched for among all rays.
                         if (current.Org.GetDistanceTo(neighbour.End) > 0.001)
                         {
@@ -196,7 +192,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             }
                         }
                     }
-                    neighbour = nL.hf;
+                    neighbour = nL.SecondRay;
                     if (neighbour != null)
                     {
                         if (end.GetDistanceTo(neighbour.Org) > 0.001)
@@ -224,9 +220,9 @@ namespace Brivelin.AECPlus.BatiRoof
                     }
                     // Solid geometry is rebuilt only when at least one saw was placed, and at most
                     // once per ray.
-                    if (flag && nL.hg != null)
+                    if (flag && nL.NodeElement != null)
                     {
-                        nL.hg.ConstructSolidGeometry();
+                        nL.NodeElement.ConstructSolidGeometry();
                     }
                 }
             }
@@ -242,11 +238,11 @@ namespace Brivelin.AECPlus.BatiRoof
                 foreach (RayXYZ rayXYZ in rays.Rays)
                 {
                     bool flag = false;
-                    NL nl = rayXYZ.Tag as NL;
-                    AL al = nl.hd as AL;
+                    PurlinPlacement nl = rayXYZ.Tag as PurlinPlacement;
+                    AL al = nl.Tag as AL;
                     if (al != null)
                     {
-                        if (nl.hg != null)
+                        if (nl.NodeElement != null)
                         {
                             if (al.gn != null)
                             {
@@ -264,7 +260,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             }
                             if (flag)
                             {
-                                nl.hg.ConstructSolidGeometry();
+                                nl.NodeElement.ConstructSolidGeometry();
                             }
                         }
                     }
@@ -408,9 +404,9 @@ namespace Brivelin.AECPlus.BatiRoof
                 foreach (RayXYZ current in rays.Rays)
                 {
                     RayXYZ rayXYZ = current.Clone() as RayXYZ;
-                    XL xL = current.Tag as XL;
-                    double width = xL.L.CrossSectionWidth;
-                    double height = xL.L.CrossSectionHeight;
+                    RafterPlacement xL = current.Tag as RafterPlacement;
+                    double width = xL.Rafter.CrossSectionWidth;
+                    double height = xL.Rafter.CrossSectionHeight;
                     PlanePN planePN = null;
                     // Same offset rule as GetHeightOffset. The raised Org moves the beam up, while
                     // planePN stays at the unraised Org for the valley, hip or ridge saw.
@@ -431,16 +427,16 @@ namespace Brivelin.AECPlus.BatiRoof
                     // Members no longer than their cross-section height get no beam node.
                     if (rayXYZ.Dir.Length > height)
                     {
-                        Matrix34 axis = xL.L.GetMatrixFromAxis(rayXYZ.Org, rayXYZ.End);
-                        xL.M = axis;
+                        Matrix34 axis = xL.Rafter.GetMatrixFromAxis(rayXYZ.Org, rayXYZ.End);
+                        xL.Transform = axis;
                         NcNode ncNode = new NcTree().Root.CreateBeamNode(true, ResourceHelper.GetString(SL.L(195641)), axis, eAxisPosture.z0, rayXYZ.Dir.Length, width, height, 1);
                         if (ncNode != null)
                         {
                             ncNode.Typ = 10006;
-                            // The node and XL.hh point at each other through Tag, so later steps
+                            // The node and RafterPlacement.hh point at each other through Tag, so later steps
                             // can go from node to ray and back.
                             ncNode.Tag = current;
-                            xL.hh = ncNode;
+                            xL.Node = ncNode;
                             if (planePN != null)
                             {
                                 NcNode ncNode2 = CncSaws.CNC_PlaceSawValleyHipRidge(ncNode, rayXYZ.Org, planePN, null);
@@ -458,12 +454,12 @@ namespace Brivelin.AECPlus.BatiRoof
         {
             try
             {
-                XL xL = ray.Tag as XL;
+                RafterPlacement xL = ray.Tag as RafterPlacement;
                 if (xL == null)
                 {
                     return false;
                 }
-                RayXYZArray rayXYZArray = xL.hk.Crease.GetEdges(false);
+                RayXYZArray rayXYZArray = xL.Surface.Crease.GetEdges(false);
                 int num = points.Count - 1;
                 int num2 = -1;
                 int num3 = -1;
@@ -567,9 +563,9 @@ namespace Brivelin.AECPlus.BatiRoof
                 }
                 foreach (RayXYZ current in rays.Rays)
                 {
-                    XL xL = current.Tag as XL;
-                    double crossSectionWidth = xL.L.CrossSectionWidth;
-                    double crossSectionHeight = xL.L.CrossSectionHeight;
+                    RafterPlacement xL = current.Tag as RafterPlacement;
+                    double crossSectionWidth = xL.Rafter.CrossSectionWidth;
+                    double crossSectionHeight = xL.Rafter.CrossSectionHeight;
                     PlanePN planePN = new PlanePN(current.Org, Vector3.Normalize(new Vector3(-current.Dir.y, current.Dir.x, 0.0)));
                     PlanePN planePN2 = new PlanePN(planePN);
                     planePN2.InParallelDisplace(0.5 * crossSectionWidth * num);
@@ -619,8 +615,8 @@ namespace Brivelin.AECPlus.BatiRoof
                                 current.Dir.CopyValuesFrom(vector3List3 - vector3List2);
                                 // Either end edge may be null if the end point carried no edge
                                 // tag.
-                                xL.hj = new AL(garmeZoEdge, garmeZoEdge2);
-                                xL.hh = ncNode;
+                                xL.Union = new AL(garmeZoEdge, garmeZoEdge2);
+                                xL.Node = ncNode;
                                 ncNode.Tag = current;
                             }
                         }

@@ -1,6 +1,5 @@
 using System;
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Kernel;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Export;
 using Brivelin.CyMath;
@@ -120,7 +119,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			}
 			catch (Exception ex)
 			{
-				this.Log( ex.StackTrace, LoggingType.BugFix );
+				this.Log( ex.StackTrace, LoggingType.Debug );
 			}            
         }
         

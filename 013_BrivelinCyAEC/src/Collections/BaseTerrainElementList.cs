@@ -2,13 +2,14 @@ using System;
 using System.Runtime.CompilerServices;
 using Brivelin.CyAEC.Elements.Terrain;
 using Brivelin.PrilaZo;
+using Strings = Brivelin.CyAEC.Collections.BaseTerrainElementListStrings;
 using NineRays.Obfuscator;
 
 // ReSharper disable All
 namespace Brivelin.CyAEC.Collections
 {
     [Serializable]
-    public class BaseTerrainElementList : IBaseTerrainElementList
+    public class BaseTerrainElementList : IBaseTerrainElementList, System.Collections.IList, System.Collections.ICollection, System.Collections.IEnumerable, ICloneable
     {
         [NotObfuscate]
         private readonly Data _data;
@@ -628,7 +629,7 @@ namespace Brivelin.CyAEC.Collections
             }
         }
         [Serializable]
-        private sealed class Enumerator : IBaseTerrainElementEnumerator
+        private sealed class Enumerator : IBaseTerrainElementEnumerator, System.Collections.IEnumerator
         {
             private readonly Data _data;
             private int _count;

@@ -5,9 +5,7 @@ using System.Resources;
 
 using Brivelin.CyCore.Serialization;
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.Utility;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Base;
 
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.IO;
@@ -98,8 +96,8 @@ namespace Brivelin.CyCatalog.ChunkData
     {
       try
       {
-        IORegister register = IOManager.IORegistry[CyFileType.CySymbol];
-        CyOpenFileDialog fileDialog = new CyOpenFileDialog(CyFileType.CySymbol, register.Loaders);
+        IORegister register = IOManager.IORegistry[CyFileType.Symbol];
+        CyOpenFileDialog fileDialog = new CyOpenFileDialog(CyFileType.Symbol, register.Loaders);
         if(DialogResult.OK == fileDialog.ShowDialog())
         {
           // Only loaders that are SymbolLoader instances are used; any other chosen loader leaves

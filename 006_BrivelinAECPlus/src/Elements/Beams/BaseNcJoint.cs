@@ -2,18 +2,14 @@ using System;
 using System.Collections.Generic;
 using System.Runtime.Serialization;
 
-using Brivelin.AECPlus.Elements.SteelStructures;
 using Brivelin.AECPlus.Resources;
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Materials;
-using Brivelin.CyAEC.Modeling;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.Visual;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Controls.ChildObjects;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
@@ -193,7 +189,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
             }
         }
 
@@ -289,7 +285,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
             }
         }
 
@@ -311,7 +307,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
             }
         }
 
@@ -371,7 +367,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
             }
         }
 
@@ -455,7 +451,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
             }
             base.UpdateModified(eventArgs);
@@ -511,7 +507,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
             }
         }
@@ -532,7 +528,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
                 return null;
             }
@@ -570,7 +566,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
 
                 return new List<AECElement>();
             }
@@ -679,7 +675,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.MemberMethodCalled);
+                Logging.Log(this, e.StackTrace, LoggingType.Debug);
             }
         }
 

@@ -5,7 +5,6 @@ using System.Runtime.Serialization;
 using System.Text;
 using Brivelin.AECPlus.SteelWork;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.VisuMan3D;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyGUI.Base;
@@ -232,7 +231,7 @@ namespace Brivelin.AECPlus.Elements.Beams
       }
       catch (Exception ex)
       {
-        Logging.Log(this, ex.StackTrace, LoggingType.eError);
+        Logging.Log(this, ex.StackTrace, LoggingType.Error);
       }
     }
 
@@ -326,7 +325,7 @@ namespace Brivelin.AECPlus.Elements.Beams
       }
       catch (Exception ex)
       {
-        Logging.Log(this, ex.StackTrace, LoggingType.eError);
+        Logging.Log(this, ex.StackTrace, LoggingType.Error);
       }
     }
     #endregion

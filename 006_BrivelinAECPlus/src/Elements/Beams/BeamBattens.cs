@@ -4,13 +4,11 @@ using System.Diagnostics.CodeAnalysis;
 using System.Linq;
 using System.Runtime.Serialization;
 using System.Text;
-using batiUtils;
 using Brivelin.AECPlus.BatiRoof;
 using Brivelin.AECPlus.Elements.Roof;
 using Brivelin.AECPlus.GeoTools;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Elements;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
@@ -105,7 +103,7 @@ namespace Brivelin.AECPlus.Elements.Beams
       }
       catch (Exception ex)
       {
-        Logging.Log(null, ex.StackTrace, LoggingType.eError);
+        Logging.Log(null, ex.StackTrace, LoggingType.Error);
       }
     }
 
@@ -425,7 +423,7 @@ namespace Brivelin.AECPlus.Elements.Beams
       }
       catch (Exception ex)
       {
-        Logging.Log(this, ex.StackTrace, LoggingType.eError);
+        Logging.Log(this, ex.StackTrace, LoggingType.Error);
       }
     }
 

@@ -1,7 +1,6 @@
 using System;
 using System.Runtime.Serialization;
 
-using Brivelin.CyCore.Dialog;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
@@ -174,7 +173,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return (false);
             }
         }
@@ -223,7 +222,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return (false);
             }
         }
@@ -272,7 +271,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception ex)
                 {
-                    Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                    Logging.Log(this, ex.StackTrace, LoggingType.Error);
                     return false;
                 }
             }
@@ -286,7 +285,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception ex)
                 {
-                    Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                    Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 }
             }
         }
@@ -313,7 +312,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception ex)
                 {
-                    Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                    Logging.Log(this, ex.StackTrace, LoggingType.Error);
                     return 0;
                 }
             }
@@ -325,7 +324,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 }
                 catch (Exception ex)
                 {
-                    Logging.Log(this, ex.StackTrace, LoggingType.ERROR);
+                    Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 }
             }
         }

@@ -4,8 +4,6 @@ using System.Drawing;
 using System.Windows.Forms;
 
 using Brivelin.CyCore;
-using Brivelin.CyCore.Annotations;
-using Brivelin.CyCore.Viewport;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Graphics3D;
@@ -17,9 +15,6 @@ using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyMath;
 
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Bars;
-using Brivelin.CyGUI.Bars.UltraBars;
-using Brivelin.CyGUI.Input;
 
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Materials;
@@ -138,7 +133,7 @@ namespace Brivelin.AECPlus.Elements.Common
             {
                 this.updatingDialogData = true;
 
-                this.opManual.Checked = FlagSet.AnyFlagsSet(prop.ManuelStatus, (int)ComponentManuelFlags.manuel);
+                this.opManual.Checked = FlagSet.AnyFlagsSet(prop.ManuelStatus, (int)ComponentManuelFlags.material);
 
                 this.LanguageChanged();
 
@@ -150,12 +145,12 @@ namespace Brivelin.AECPlus.Elements.Common
             {
                 // Only the manuel bit is set or cleared; other flags such as geometrical or
                 // material locks are kept.
-                if (this.opManual.Checked) prop.ManuelStatus |= (int)ComponentManuelFlags.manuel;
+                if (this.opManual.Checked) prop.ManuelStatus |= (int)ComponentManuelFlags.material;
                 else
                     if (prop.ManuelStatus != (int)ComponentManuelFlags.none)
                     {
                         int i = prop.ManuelStatus;
-                        FlagSet.RemoveFlag(ref i, (int)ComponentManuelFlags.manuel);
+                        FlagSet.RemoveFlag(ref i, (int)ComponentManuelFlags.material);
                         prop.ManuelStatus = i;
                     }
 

@@ -2,8 +2,6 @@ using System.Runtime.Serialization;
 using System;
 using System.ComponentModel;
 using System.Collections.Generic;
-using Brivelin.BResource;
-using Brivelin.CyAEC.Utils;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyMath;
@@ -16,7 +14,6 @@ using Brivelin.CyGUI.Base;
 using Brivelin.CyMath.Geo2D;
 using GarmeZo;
 using Brivelin.CyAEC;
-using Brivelin.CyView;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyNcStruct;
 using Brivelin.CySolid;
@@ -27,6 +24,7 @@ using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.Common;
 using Brivelin.AECPlus.GeoTools;
 using Brivelin.CyMath.Geo3D;
+using SL = A.SL;
 
 namespace Brivelin.AECPlus.Elements.Roof
 {

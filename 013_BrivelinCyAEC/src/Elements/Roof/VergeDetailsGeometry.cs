@@ -5,6 +5,7 @@ using System.Collections.Generic;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
+using DoubleCollection = Brivelin.CyMath.Collections.DoubleList;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
@@ -87,7 +88,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 			}
 			catch (Exception ex)
 			{
-				Logging.Log(refEdge, ex.StackTrace, LoggingType.Exception);
+				Logging.Log(refEdge, ex.StackTrace, LoggingType.ExceptionCaught);
 			}
 			return false;
 		}
@@ -132,7 +133,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 			}
 			catch (Exception ex)
 			{
-				Logging.Log(n, ex.StackTrace, LoggingType.Exception);
+				Logging.Log(n, ex.StackTrace, LoggingType.ExceptionCaught);
 			}
 			return null;
 		}
@@ -159,7 +160,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 			}
 			catch (Exception ex)
 			{
-				Logging.Log(n, ex.StackTrace, LoggingType.Exception);
+				Logging.Log(n, ex.StackTrace, LoggingType.ExceptionCaught);
 			}
 			return false;
 		}
@@ -624,7 +625,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 			}
 			catch (Exception ex)
 			{
-				Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+				Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
 			}
 			return null;
 		}

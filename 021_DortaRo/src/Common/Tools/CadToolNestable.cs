@@ -9,19 +9,19 @@ namespace DortaRo.Common.Tools
   using Brivelin.CyMath;
   using Brivelin.CyMath.Geo3D;
   using Brivelin.CyMath.Collections;
-  using Brivelin.CyMath.Surfaces;
-  using Brivelin.CyMath.Shp3;
   using Brivelin.CyNcStruct;
   using Brivelin.CyNcStruct.CAM;
   using Brivelin.CyNcStruct.Lib3D;
   using Brivelin.PrilaZo;
   using Brivelin.CyCore;
-  using Brivelin.CyCore.BoundingBox;
   using Brivelin.CyCore.Tools;
   using Brivelin.CyCore.Collections;
   using Brivelin.CyCore.Guides;
   using Brivelin.CyCore.Cursors;
-  using DortaRo.Elements;
+  using global::DortaRo.Elements;
+  using ResourceHelper = global::DortaRo.ResourceHelper;
+  using Application = Brivelin.CyCore.Application;
+  using Cursor = Brivelin.CyCore.Cursors.Cursor;
 
   /// <summary>
   /// Nested tool that collects model elements by click. Shift adds to the selection when
@@ -54,7 +54,7 @@ namespace DortaRo.Common.Tools
         // Returning here keeps the Shift press from reaching the base handler. The flag is cleared
         // on any key release.
         if (this.MultiSelect)
-        { this.ShiftSelectionActive = true; return Tool.Result.ok; }
+        { this.ShiftSelectionActive = true; return Tool.Result.GoOn; }
       }
 
       if (e.KeyCode == Keys.Escape)
@@ -89,13 +89,13 @@ namespace DortaRo.Common.Tools
           FillMenu();
         }
       }
-      return Tool.Result.ok;
+      return Tool.Result.GoOn;
     }
 
     public override void Menu_ExitClick(object sender, EventArgs e)
     {
       base.Menu_ExitClick(sender, e);
-      Tool dummy = this.Document.ToolStack.Pop(Tool.Result.aborted);
+      Tool dummy = this.Document.ToolStack.Pop(Tool.Result.Abort);
     }
 
     public void DeSelectObjects(bool updateScreen)
@@ -194,7 +194,7 @@ namespace DortaRo.Common.Tools
         }
         AddSelectedObject(this.ShiftSelectionActive, element as BaseObject);
       }
-      return Tool.Result.ok;
+      return Tool.Result.GoOn;
     }
 
     public override void SetStatusbarText()
@@ -284,7 +284,7 @@ namespace DortaRo.Common.Tools
         // In single-selection mode Shift is passed on, so every click replaces the selection.
         if (singleSelection == false)
         {
-          this.ShiftSelectionActive = true; return Tool.Result.ok;
+          this.ShiftSelectionActive = true; return Tool.Result.GoOn;
         }
       }
 
@@ -315,13 +315,13 @@ namespace DortaRo.Common.Tools
           this.menu = contextMenu;
         }
       }
-      return Tool.Result.ok;
+      return Tool.Result.GoOn;
     }
 
     public override void Menu_ExitClick(object sender, EventArgs e)
     {
       base.Menu_ExitClick(sender, e);
-      Tool dummy = this.Document.ToolStack.Pop(Tool.Result.aborted);
+      Tool dummy = this.Document.ToolStack.Pop(Tool.Result.Abort);
     }
 
     protected Tool.Result AddSelectedObject(bool multiSelect, PlanePN pln)
@@ -372,7 +372,7 @@ namespace DortaRo.Common.Tools
       CursorNCPosition();
       ////////////
 
-      return Tool.Result.ok;
+      return Tool.Result.GoOn;
 
     } // AddSelectedPlane
 
@@ -380,7 +380,7 @@ namespace DortaRo.Common.Tools
     {
       // Highlighting works only with the bar selection cursor. Each plane's triangles are tagged
       // with the plane's source object before they are added.
-      DortaRo.Elements.BarTools.Cursor3dSelectBar curs = this.Cursor as DortaRo.Elements.BarTools.Cursor3dSelectBar;
+      global::DortaRo.Elements.BarTools.Cursor3dSelectBar curs = this.Cursor as global::DortaRo.Elements.BarTools.Cursor3dSelectBar;
       if (curs == null) return;
       curs.ClearPlanes();
       foreach (PlanePN pn in this.selectedPln)
@@ -406,7 +406,7 @@ namespace DortaRo.Common.Tools
         PlanePN pln = SnapPlanePN(out obj);
         if (pln == null)
         {
-          return Tool.Result.ok;
+          return Tool.Result.GoOn;
         }
         // Lines and guides give triangles built from the line and plane, and AEC elements give the
         // surface under the cursor. Any other snap is ignored, so the selection changes only when
@@ -428,13 +428,13 @@ namespace DortaRo.Common.Tools
             Triangle3List tri = Cursor3dUniversal.SurfaceUnderCursor(this, point);
             if (tri == null)
             {
-              return Tool.Result.ok;
+              return Tool.Result.GoOn;
             }
             pln.Point.Tag = tri;
           }
           else
           {
-            return Tool.Result.ok;
+            return Tool.Result.GoOn;
           }
         pln.Tag = obj;
         return AddSelectedObject(this.ShiftSelectionActive, pln);
@@ -443,7 +443,7 @@ namespace DortaRo.Common.Tools
       {
         // Only the stack trace is logged. The click is then ignored, and the tool stays active.
         Logging.Log(this, ex.StackTrace, LoggingType.Error);
-        return Tool.Result.ok;
+        return Tool.Result.GoOn;
       }
     }
 

@@ -9,7 +9,6 @@ using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Solids;
-using Brivelin.AEC;
 using Brivelin.AECPlus;
 using Brivelin.CyAEC.Elements;
 using Brivelin.AECPlus.Elements.Common;
@@ -23,7 +22,6 @@ using System.Drawing.Drawing2D;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CySolid.Collections;
-using Brivelin.PrilaZo.ComponentModel;
 using Brivelin.CyCore.Collections;
 
 
@@ -182,16 +180,16 @@ namespace DortaRo.Elements.BarElements
     {
       switch (nameCase)
       {
-        case TypeNameCase.LOWERCASE:
+        case TypeNameCase.LowerCase:
           {
             return ResourceHelper.GetString("Barelement");
           }
 
-        case TypeNameCase.CAPITALIZED:
+        case TypeNameCase.UpperFirstCase:
           {
             return ResourceHelper.GetString("Barelement");
           }
-        case TypeNameCase.UPPERCASE:
+        case TypeNameCase.UpperCase:
           {
             return ResourceHelper.GetString("Barelement");
           }
@@ -201,17 +199,17 @@ namespace DortaRo.Elements.BarElements
 
     public override bool IsMutableBy(Modifications modification)
     {
-      if (FlagSet.AnyFlagsSet(modification, Modifications.CHANGED_GEOMETRY))
+      if (FlagSet.AnyFlagsSet(modification, Modifications.Transform))
       {
         return true;
       }
 
-      if (FlagSet.AnyFlagsSet(modification, Modifications.MOVABLE | Modifications.TURNABLE | Modifications.STRETCHABLE | Modifications.SCALABLE))
+      if (FlagSet.AnyFlagsSet(modification, (Modifications.MoveX | Modifications.MoveY | Modifications.MoveZ) | (Modifications.RotateX | Modifications.RotateY | Modifications.RotateZ) | Modifications.Transform | Modifications.Transform))
       {
         return true;
       }
 
-      if (FlagSet.AnyFlagsSet(modification, Modifications.RENAMABLE | Modifications.COMMENTABLE | Modifications.COPYABLE | Modifications.CUTABLE))
+      if (FlagSet.AnyFlagsSet(modification, Modifications.AssignProperties | Modifications.AssignProperties | Modifications.Copy | Modifications.Delete))
       {
         return true;
       }

@@ -1,16 +1,12 @@
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Commands;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
-using Brivelin.CyMaObject;
-using Brivelin.CyMaObject.Tools;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyNcStruct.Model3D.PolyForms;
 using System;
 using System.Windows.Forms;
 using DortaRo.Common.Tools;
@@ -56,7 +52,7 @@ namespace DortaRo.Elements.BarTools
             if (e.KeyCode == Keys.ShiftKey && MultiSelect)
             {
                 ShiftSelectionActive = true;
-                return Result.Continue;
+                return Result.GoOn;
             }
 
             return base.OnKeyDown(sender, e, viewMap);
@@ -80,13 +76,13 @@ namespace DortaRo.Elements.BarTools
             }
             // Always continues, whatever the base handler returned, so a mouse-up never ends
             // selection.
-            return Result.Continue;
+            return Result.GoOn;
         }
 
         public override void Menu_ExitClick(object sender, EventArgs e)
         {
             base.Menu_ExitClick(sender, e);
-            Tool pop = document.ToolStack.Pop(Result.Finished);
+            Tool pop = document.ToolStack.Pop(Result.Done);
 
         }
 
@@ -159,7 +155,7 @@ namespace DortaRo.Elements.BarTools
 
                 AddSelectedObject(ShiftSelectionActive, barEle);
             }
-            return Tool.Result.Continue;
+            return Tool.Result.GoOn;
          }
 
 

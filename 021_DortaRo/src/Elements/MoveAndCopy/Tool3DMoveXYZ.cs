@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using Brivelin.AECPlus;
 using Brivelin.AECPlus.GeoTools;
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.CyClick;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
@@ -14,7 +13,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.GeoMath;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.PrilaZo;
@@ -139,11 +137,11 @@ namespace DortaRo.Elements.MoveAndCopy
 					// tool.
 					return ResetTool();
 				}
-				return Tool.Result.__FWApp_NO_ERROR;
+				return Tool.Result.GoOn;
 			}
 			catch
 			{
-				return Tool.Result.esc;
+				return Tool.Result.Abort;
 			}
 		}
 
@@ -154,7 +152,7 @@ namespace DortaRo.Elements.MoveAndCopy
 		protected override Tool.Result ResetTool()
 		{
             base.ResetTool();
-			return Tool.Result.__FWApp_RESTART;
+			return Tool.Result.GoOn;
 		}
 	}
 }

@@ -2,9 +2,8 @@ using System.Windows.Forms;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyNcStruct.CadParas;
 using Brivelin.AECPlus.NcStruct.Solids;
-using static Brivelin.AECPlus.A;
+using SL = A.SL;
 
 namespace Brivelin.AECPlus.NcStruct.CAM.Drilling
 {

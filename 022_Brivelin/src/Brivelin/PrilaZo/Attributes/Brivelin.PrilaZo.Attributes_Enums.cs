@@ -76,6 +76,11 @@ namespace Brivelin.PrilaZo.Attributes
     Visible,
     WindowsIfSelectedType,
     Write,
+    AECObject,
+    Comment,
+    CyGUIDialogControlTag,
+    Embed,
+    selectable,
     Checkbox,
     Table
   }

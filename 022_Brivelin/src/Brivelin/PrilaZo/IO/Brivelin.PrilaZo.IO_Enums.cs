@@ -34,7 +34,9 @@ namespace Brivelin.PrilaZo.IO
     Custom,
     Mesh,
     Part,
-    Symbol
+    Symbol,
+    Script,
+    Language
   }
 
   /// <summary>
