@@ -25,7 +25,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 	{
         #region IPlugIn members
 
-        void IPlugIn.ActivatedView(ViewEventArgs e)
+        private void ActivatedView(ViewEventArgs e)
         {
             try
             {
@@ -60,7 +60,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 					if ((e.View.ViewMap.ViewMan.ViewManKey == VIEMAN_PERSPECTIVE_GUID) ||
 						(e.View.ViewMap.ViewMan.ViewManKey == VIEMAN_SECTIONVIEW_GUID))
 					{
-						Plot2DElement plotElementOfView = Plot2DElement.YL((BFoil)e.View.ViewMap.ViewFoil);
+						Plot2DElement plotElementOfView = Plot2DElement.GetPlotData2DFromFoil((BFoil)e.View.ViewMap.ViewFoil);
 						if (plotElementOfView != null)
 						{
 							if (plotElementOfView.Plot2DProps == null)
@@ -71,7 +71,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 					}
 
 
-					PsiDetail3DElement psiThermElement = ActiveSelectedEolProjektElement();
+					PsiDetail3DElement psiThermElement = GetActivePsiDetail3DElement();
 					if (psiThermElement != null)
 					{
 						bu.SetPsiDetailPropertiesReference(psiThermElement.DetailProps, e.View);
@@ -206,18 +206,18 @@ namespace Brivelin.PlugIns.PsiTherm3D
             }
         }
 
-        void IPlugIn.DeactivatedView(ViewEventArgs e)
+        private void DeactivatedView(ViewEventArgs e)
         {
         }
 
-        void IPlugIn.ClosedDocument(DocumentEventArgs e)
+        private void ClosedDocument(DocumentEventArgs e)
         {
             // Clears the flag set in ActivatedView so the tool group is activated again for the
             // next document.
             this.bw = false; //Reset
         }
 
-        void IPlugIn.HelpTopics(IView view)
+        private void HelpTopics(IView view)
         {
             try
             {
@@ -230,7 +230,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 			}
         }
 
-        void IPlugIn.RunProjectStartCategory(ProjectStartCategorieEventArgs e)
+        private void RunProjectStartCategory(ProjectStartCategorieEventArgs e)
         {
             try
             {
@@ -375,7 +375,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 			view3D.VisuProps.BackgroundColor = Color.White;
 		}
 
-        void IPlugIn.ViewIndexChanged(ViewEventArgs e)
+        private void ViewIndexChanged(ViewEventArgs e)
         {
             try
             {
@@ -407,13 +407,13 @@ namespace Brivelin.PlugIns.PsiTherm3D
             }
         }
 
-        void IPlugIn.ToolClick(MDIParentToolEventHandlerArgs e)
+        private void ToolClick(MDIParentToolEventHandlerArgs e)
         {
             try
             {
 				// The main control is created lazily on the first tool click before any tool
 				// handler can use it.
-				if (bu == null) InitializeMainControl();
+				if (bu == null) CreatePsiTherm3DCtrlForm();
 
                 // Only left button clicks are handled; other event types and buttons are ignored.
                 if ((e.typ == eMDIParentToolEventHandlerTyp.ToolClick) && (e.button == MouseButtons.Left))

@@ -8,9 +8,7 @@ using Brivelin.CyCore.Tools;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyNcStruct.Base;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyNcStruct.Universal3D;
 using Brivelin.DalraVel;
 using Brivelin.PrilaZo;
 using DortaRo.Common.Tools;
@@ -28,10 +26,7 @@ using Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools;
-using Brivelin.PlugIns.PsiTherm3D.Elements3D.Ucontrol;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue;
-using Brivelin.PlugIns.PsiTherm3D.Elements3D.ViewControls;
-using Brivelin.PlugIns.PsiTherm3D.Properties;
 
 namespace Brivelin.PlugIns.PsiTherm3D
 {
@@ -401,7 +396,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				// A document with no internal foil, or an internal foil with no
 				// PsiDetail3DElement, adds no detail lines. The roof guide lines below are still
 				// added.
-				BFoilInternal bfoilInternal = GetInternalFoil(document);
+				BFoilInternal bfoilInternal = ThermalViewFoilof(document);
 				bool flag = bfoilInternal != null;
 				if (flag)
 				{

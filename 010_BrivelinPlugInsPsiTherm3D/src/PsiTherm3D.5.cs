@@ -6,7 +6,6 @@ using System.Resources;
 
 using Brivelin.DalraVel;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Entities;
 using Brivelin.CyCore.Tools;
 using Brivelin.PrilaZo;
 
@@ -14,42 +13,28 @@ using DortaRo.Common.Tools;
 using DortaRo.Elements.BarTools;
 using DortaRo.Elements.Edit;
 using DortaRo.Elements.MoveAndCopy;
-using DortaRo.Common.Toolbox;
 using DortaRo.Elements.BarElements;
-using DortaRo.Elements.ElementSelectionFilters;
-using DortaRo.Elements.TriangleService;
-using DortaRo.Elements.SolidElements;
-using DortaRo.LinksAPI.SimpleAPI;
 using DortaRo;
 using DortaRo.Elements;
 
 using Brivelin.CyCore.Cursors;
 
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Frames;
 
 
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
 using System.Drawing.Drawing2D;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;
-using Brivelin.CyCore.Undo;
 using System.Xml.Serialization;
 
 
 using Brivelin.CySolid;
-using Brivelin.CySolid.Elements.Basic;
 using Brivelin.CyGUI;
 using System.Drawing.Imaging;
-using combit.ListLabel23.DataProviders;
 using DortaRo.Common;
-using DortaRo.Elements.SolidTools;
 using System.Diagnostics;
 using Brivelin.CyMath;
-using DortaRo.Elements.AreaElements;
-using Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools.Openings;
-using Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools.RoofElements;
-using Brivelin.PlugIns.PsiTherm3D.Elements3D.Calculator;
 using Brivelin.MeltaBex;
 using System.Runtime.InteropServices;
 

@@ -14,8 +14,6 @@ using Brivelin.CyGUI.Drawing;
 using Brivelin.PrilaZo;
 using Brivelin.CyCore.Tools;
 using Brivelin.AECPlus;
-using Brivelin.DortaRo.Common.Tools;
-using Brivelin.DortaRo.Elements.MoveAndCopy;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar;
@@ -123,7 +121,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                         {
                             Tool cpFactorUTool =
                                 new ToolColorBar(
-                                    Plot2DElement.FindPlot2DUElement((BFoil)bu.TheViewRef.ViewMap.ViewFoil),
+                                    Plot2DElement.GetPlotData2DFromFoil((BFoil)bu.TheViewRef.ViewMap.ViewFoil),
                                     activeView, ResourceHelper.GetString("t_facorU"),
                                     Tool.ExclusiveMode.StayOn);
                             activeView.Document.ToolStack.Push(cpFactorUTool, true);
@@ -194,7 +192,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
                 // Opening the section view requires a valid licence. CheckLicense(true) handles
                 // the user feedback, and this method just stops.
-                if (!CheckLicense(true))
+                if (!L(true))
                 {
                     return;
                 }
@@ -209,7 +207,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             try
             {
-                if (!CheckLicense(true))
+                if (!L(true))
                 {
                     return;
                 }
@@ -251,7 +249,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                     case (TransformEventArgs.eTransformtype.Move):
                         Tool3DMoveXYZ tl3DMoveXYZ = new Tool3DMoveXYZ(2, e.Objects, Brivelin.CyCore.Application.ActiveDocument,
                                             Brivelin.CyCore.Application.ActiveFoil, CLL.L(12787), null, Tool.ExclusiveMode.StayOn);
-                        tl3DMoveXYZ.OnAddGuides += new Brivelin.DortaRo.Common.Tools.CadTool3dUniversal.OnAddGuidesEventHandler(AfterCloneHydrophTool);
+                        tl3DMoveXYZ.OnAddGuides += new DortaRo.Common.Tools.CadTool3dUniversal.OnAddGuidesEventHandler(AfterCloneHydrophTool);
                         Brivelin.CyCore.Application.ActiveDocument.ToolStack.Push(tl3DMoveXYZ, true);
                         cloneTool = true;
                         break;
@@ -417,13 +415,13 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 return;
             }
 
-            if (!CheckLicense(true))
+            if (!L(true))
             {
                 return;
             }
             try
             {
-                PsiDetail3DElement psiDet = FindActivePsiDetail();
+                PsiDetail3DElement psiDet = GetActivePsiDetail3DElement();
                 if (psiDet == null)
                 {
                     DialogResult dr = MessageBox.Show(ResourceHelper.GetString("t_FEM_NET_executed_first"));
@@ -501,7 +499,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
                 // The detail lookup happens before the view and licence checks, so a missing
                 // detail shows its message even when there is no active view.
-                PsiDetail3DElement psiDet = FindActivePsiDetail();
+                PsiDetail3DElement psiDet = GetActivePsiDetail3DElement();
                 if (psiDet== null)
                 {
                     DialogResult dr = MessageBox.Show(ResourceHelper.GetString("t_FEM_NET_executed_first"));
@@ -511,7 +509,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 {
                     return;
                 }
-                if (!CheckLicense(true))
+                if (!L(true))
                 {
                     return;
                 }
@@ -588,13 +586,13 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
                 return;
             }
-            if (!CheckLicense(true))
+            if (!L(true))
             {
                 return;
             }
             try
             {
-                PsiDetail3DElement psiDet = FindActivePsiDetail();
+                PsiDetail3DElement psiDet = GetActivePsiDetail3DElement();
                 if (psiDet == null)
                 {
                     DialogResult dr = MessageBox.Show(ResourceHelper.GetString("t_FEM_NET_executed_first"));
@@ -640,7 +638,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 {
                     return;
                 }
-                PsiDetail3DElement psiDet = FindActivePsiDetail();
+                PsiDetail3DElement psiDet = GetActivePsiDetail3DElement();
                 if (psiDet == null)
                 {
                     return;
@@ -738,7 +736,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             // Both overloads return the detail found on the internal foil of a document, or null
             // when that foil or its detail is missing. This one uses the active document.
-            BFoilInternal internalFoilPsiDetail = FindOtherFoil(Application.ActiveDocument);
+            BFoilInternal internalFoilPsiDetail = ThermalViewFoilof(Application.ActiveDocument);
             if (internalFoilPsiDetail  != null)
             {
                     PsiDetail3DElement psiDet = PsiDetail3DElement.Find(internalFoilPsiDetail);
@@ -751,7 +749,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         }
         internal PsiDetail3DElement FindPsiDetail(Document document)
         {
-            BFoilInternal internalFoilPsiDetail = FindOtherFoil(document);
+            BFoilInternal internalFoilPsiDetail = ThermalViewFoilof(document);
             if (internalFoilPsiDetail != null)
             {
                 PsiDetail3DElement psiDet = PsiDetail3DElement.Find(internalFoilPsiDetail);

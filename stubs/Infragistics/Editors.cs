@@ -1,4 +1,4 @@
-// Stand-in for Infragistics.Win.UltraWinEditors (check box, text box, option set, font name box, combo and time zone
+// Stand-in for Infragistics.Win.UltraWinEditors (check box, text box, option set, font name box, combo, time zone and track bar
 // editors) and the value list items they show: real Windows Forms controls, only the members the callers use.
 using System;
 using System.Collections.Generic;
@@ -248,6 +248,7 @@ namespace Infragistics.Win.UltraWinEditors
         public void EndInit() { }
         public new ComboEditorItems Items { get; }
         public ImageList ImageList { get; set; }
+        public EmbeddableElementDisplayStyle DisplayStyle { get; set; }
         public Color ImageTransparentColor { get; set; }
         public new DropDownStyle DropDownStyle
         {
@@ -288,6 +289,14 @@ namespace Infragistics.Win.UltraWinEditors
                 Items.Add(new ValueListItem(info, info.ToString()));
             }
         }
+    }
+
+    /// <summary>A track bar: MinValue/MaxValue are the range, ValueObject the value as an object.</summary>
+    public class UltraTrackBar : TrackBar
+    {
+        public int MinValue { get { return Minimum; } set { Minimum = value; } }
+        public int MaxValue { get { return Maximum; } set { Maximum = value; } }
+        public object ValueObject { get { return Value; } set { Value = Convert.ToInt32(value); } }
     }
 }
 

@@ -254,7 +254,7 @@ namespace A
                     return;
                 }
 
-                PsiDetail3DElement detail3DElement = PsiTherm3D.aaf();
+                PsiDetail3DElement detail3DElement = PsiTherm3D.GetActivePsiDetail3DElement();
 
                 if (!(detail3DElement == null))
                 {
@@ -761,7 +761,7 @@ namespace A
             {
                 bool flag = true;
 
-                PsiDetail3DElement detail3DElement = PsiTherm3D.aaf();
+                PsiDetail3DElement detail3DElement = PsiTherm3D.GetActivePsiDetail3DElement();
 
                 if (!(detail3DElement == null))
                 {
@@ -1113,7 +1113,7 @@ namespace A
                     if (!(bView2D.View == null) && (bView2D.View.ViewMap.ViewMan).Equals(viewMan))
                     {
                         result =
-                            Plot2DElement.YL(
+                            Plot2DElement.GetPlotData2DFromFoil(
                                 (bView2D.View.ViewMap as ViewMap2D).
                                     ViewFoil);
 

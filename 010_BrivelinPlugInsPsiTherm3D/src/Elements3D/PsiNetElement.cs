@@ -7,7 +7,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
-using DortaRo.Structs;
 using DraraLio.Fem2DHeat.Plot;
 using Brivelin.PlugIns.PsiTherm3D.V2D;
 using System;
@@ -292,7 +291,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
         {
             // The outline comes from the parent plot. A parent that is not a Plot2DElement is
             // passed on as null.
-            return Plot2DElement.YL(viewMan, Parent as Plot2DElement);
+            return (Parent as Plot2DElement)?.GetPoly2D(viewMan);
         }
 
         //----------------------------------------

@@ -1,7 +1,6 @@
 using System;
 using System.Windows.Forms;
 
-using Brivelin.CyGUI.Edit;
 
 
 using Brivelin.CyMath;
@@ -16,7 +15,6 @@ using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Views;
 using Brivelin.CyCore.Sections;
 
-using Brivelin.AECPlus.Manager;
 
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Text;
@@ -113,7 +111,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Extra
 
                 // onlly visible in detail view
                 // copy dimensionlines etc. to new view
-                PsiDetail3DElement detail3DElement = PsiTherm3D.ParentPsiDetail3D();
+                PsiDetail3DElement detail3DElement = PsiTherm3D.GetActivePsiDetail3DElement();
                 detail3DElement.ViewManChanged(viewManSection);
 
 

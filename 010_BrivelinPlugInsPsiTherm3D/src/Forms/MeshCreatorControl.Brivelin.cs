@@ -4,11 +4,9 @@ using System.Drawing;
 using System.Windows.Forms;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;
 using Brivelin.CyMath;
-using Brivelin.PlugIns.PsiTherm3D.Base3D;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
-using Brivelin.CyMath.Mesh3D;
 using Brivelin.PlugIns.PsiTherm3D.Mesh;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Forms
@@ -106,7 +104,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         {
             PsiDetail3DElement element = m_Element;
             MeshGenerator3D generator = new MeshGenerator3D(element, e);
-            bool result = generator.Execute(this);
+            bool result = generator.createMesh(this);
             if (element.mesh3D == null)
                 return false;
             return true;

@@ -102,7 +102,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
       this.listLabel.AutoDefineNewPage += new AutoDefineNewPageHandler(LL_AutoDefineNewPageHandler2);
 
       // Planungsdaten holen1
-      _detail = PsiTherm3D.GetCurrentDetail();
+      _detail = PsiTherm3D.GetActivePsiDetail3DElement();
       if (_detail != null)
       {
         _siteData = _detail.Document.DataObjects.GetTypedObject(typeof(ProjectSiteAdressData)) as ProjectSiteAdressData;
@@ -186,7 +186,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
     private string GetPathToLLFile()
     {
       string language = IOManager.IORegistry[CyFileType.LlFile].DefaultPaths[0].Path;
-      PsiDetail3DElement detail = PsiTherm3D.GetCurrentDetail();
+      PsiDetail3DElement detail = PsiTherm3D.GetActivePsiDetail3DElement();
       string templateName = "PSI CALC Sheet.lsp";
       // Detail calculations of type fValue use a different report template file name.
       if (detail.DetailProps.CalcType == ePsiTherm3DTypeOfCalculation.fValue)
@@ -214,7 +214,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
     {
       try
       {
-        PsiDetail3DElement detail = PsiTherm3D.GetCurrentDetail();
+        PsiDetail3DElement detail = PsiTherm3D.GetActivePsiDetail3DElement();
         if (detail == null)
         {
           DialogResult dlgResult2 = MessageBox.Show(ResourceHelper.GetString("TxtNoProtDetailSelected"));
@@ -328,10 +328,10 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
     {
       try
       {
-        PsiDetail3DElement detail = PsiTherm3D.GetCurrentDetail();
+        PsiDetail3DElement detail = PsiTherm3D.GetActivePsiDetail3DElement();
 
-        List<SelViewProjection> projList = new List<SelViewProjection>();
-        projList.Add(new SelViewProjection(detail, this.PDRef.TheViewRef));
+        List<A.DetailViewItem> projList = new List<A.DetailViewItem>();
+        projList.Add(new A.DetailViewItem(detail, this.PDRef.TheViewRef));
 
         return GetLLItemsFromSelectedViews(projList, detail.DetailProps);
       }
@@ -353,12 +353,12 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
     /// One item is created per projection whose detail has at least one child view. Details without
     /// views are skipped silently.
     /// </summary>
-    public List<PsiTherm3DItem> GetLLItemsFromSelectedViews(List<SelViewProjection> someProjections, PsiDetail3DProperties someDetailProps)
+    public List<PsiTherm3DItem> GetLLItemsFromSelectedViews(List<A.DetailViewItem> someProjections, PsiDetail3DProperties someDetailProps)
     {
       List<PsiTherm3DItem> items = new List<PsiTherm3DItem>();
       try
       {
-        foreach (SelViewProjection projectionLoop in someProjections)
+        foreach (A.DetailViewItem projectionLoop in someProjections)
         {
           List<BView2D> childViews = projectionLoop.Detail.GetChildViews();
           if (childViews.Count > 0)
@@ -433,7 +433,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
       {
         ViewMap2D currentViewMap2D = aView.ViewMap as ViewMap2D;
         ViewMan2D currentViewMan2D = aView.ViewMap.ViewMan as ViewMan2D;
-        PsiDetail3DElement currentDetail = PsiTherm3D.GetCurrentDetail();
+        PsiDetail3DElement currentDetail = PsiTherm3D.GetActivePsiDetail3DElement();
         if (currentDetail == null)
           return null;
 
@@ -443,7 +443,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         PsiDetail3DProperties tempPsiDetail3DProps = (currentDetail.DetailProps.Clone() as PsiDetail3DProperties);
         
         Plot2DProperties tempPlot2DProps = null;
-        Plot2DElement plot2DElement = Plot2DElement.FindFirst(currentViewMap2D.ViewFoil.BaseObjectList);
+        Plot2DElement plot2DElement = Plot2DElement.GetPlotData2DFromList(currentViewMap2D.ViewFoil.BaseObjectList);
         if (plot2DElement != null)
         {
           // Without a Plot2DElement on the foil, a default property set is made so the later
@@ -457,7 +457,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         BBox3 bBox3 = GetSizeInfoForPrintBoxOfProtocol(currentViewMan2D, currentDetail, tempPsiDetail3DProps, printBoxElement);
         int protoTypeWidth;
         int protoTypeHeight;
-        OFog protoTypeView;
+        A.OffscreenView2D protoTypeView;
         GetSizeInfoForPixAndSizeViewOfProtocolType(currentViewMap2D, currentViewMan2D, currentDetail, printBoxElement, bBox3, out protoTypeWidth, out protoTypeHeight, out protoTypeView);
 
         Visibility viewVis = protoTypeView.ViewMan.ViewVisibilities;
@@ -684,7 +684,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         if (printBoxElement == null)
         {
           // The view is zoomed to fit everything only when there is no print box. With a print
-          // box, the OFog keeps the box extent given to it.
+          // box, the A.OffscreenView2D keeps the box extent given to it.
           protoTypeView.ViewMap.ShowAll();
         }
 
@@ -759,7 +759,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
 
         // If drawing does not return a Bitmap, the bundled placeholder image is used, so callers
         // never get null from this path.
-        object drawType = protoTypeView.DrawV2DObjects();
+        object drawType = protoTypeView.CreateImage();
 
         result = drawType as Bitmap;
         if (result == null)
@@ -787,7 +787,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
     /// <summary>
     /// The detail's children are inserted first and the foil objects after them.
     /// </summary>
-    private static void FillPsiViewManWithSectionMapElements(ViewMap2D aViewMap2D, PsiDetail3DElement aDetail, OFog anOFog)
+    private static void FillPsiViewManWithSectionMapElements(ViewMap2D aViewMap2D, PsiDetail3DElement aDetail, A.OffscreenView2D anOFog)
     {
       // Insert the PSI calc output profile to fill ViewMan 
       foreach (BaseObject baseObject in aDetail.Children)
@@ -803,7 +803,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
     /// <summary>
     /// holt die Werte um die Größe und Höhe der Vorschau-Bitmap zu bestimmen
     /// </summary>
-    internal static void GetSizeInfoForPixAndSizeViewOfProtocolType(ViewMap2D aViewMap2D, ViewMan2D aViewMan2D, PsiDetail3DElement aDetail, PsiPrintBoxElement aPrintBox, BBox3 aSize, out int anOverviewWidth, out int anOverviewHeight, out OFog aFog)
+    internal static void GetSizeInfoForPixAndSizeViewOfProtocolType(ViewMap2D aViewMap2D, ViewMan2D aViewMan2D, PsiDetail3DElement aDetail, PsiPrintBoxElement aPrintBox, BBox3 aSize, out int anOverviewWidth, out int anOverviewHeight, out A.OffscreenView2D aFog)
     {
       // Each side is at least 100 px, even when the detail settings hold zero or a smaller value.
       anOverviewWidth = Math.Max(100, aDetail.DetailProps.PrintPixelWidth1);
@@ -827,7 +827,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
       }
 
       // Subviewobjekt
-      aFog = new OFog(
+      aFog = new A.OffscreenView2D(
         aSize,
         new System.Drawing.Rectangle(0, 0, anOverviewWidth, anOverviewHeight),
         aViewMap2D.ViewFoil);

@@ -5,7 +5,6 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
   using System.Runtime.Serialization;
   using Brivelin.CyMath;
   using Brivelin.CyMath.Geo3D;
-  using A = BeaEex.A;
 
   /// <summary>
   /// Oberflaeche in einem Solid-Macro, mit Indizes, nicht pointern auf die Solid-Nodedefinitionen
@@ -18,6 +17,12 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
     /// </summary>
     public const byte FLAG_BOUNDARY_OUTSIDE = 1;
     public const byte FLAG_BOUNDARY_SUPER = 1 << 1;
+
+    /// <summary>Selection state of a face (its type byte): 0 when not selected.</summary>
+    public static class MacroSurfaceType
+    {
+      public const byte NotSelected = 0;
+    }
 
 
     public int[] indexList; // die bezieht sich auf die MacroMesh-Liste

@@ -4,8 +4,6 @@ using System.Linq;
 using System.Drawing;
 
 using DortaRo.Common.Tools;
-using DortaRo.CadSui.ToolLineSinks;
-using DortaRo.CadSui.ToolPointSinks;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Views;
@@ -14,8 +12,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
 
-using Brivelin.MeltaBex.Vcl;
-using Brivelin.MeltaBex.RenderTech;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Views
 {

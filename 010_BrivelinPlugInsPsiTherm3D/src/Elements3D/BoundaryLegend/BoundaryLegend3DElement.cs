@@ -1,6 +1,5 @@
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
 {
-    using A = Annotations;
     using System;
     using System.Collections.Generic;
     using System.Collections;
@@ -15,7 +14,6 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
     using Brivelin.CyMath.Geo2D;
     using Brivelin.CyMath.Geo3D;
     using Brivelin.CyMath.Collections;
-    using Brivelin.CyMath.MTransformations;
     using Brivelin.PrilaZo;
     using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
     using Brivelin.PlugIns.PsiTherm3D.Printout;
@@ -333,7 +331,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
                 // The row area starts one column-header height below the top edge of the box,
                 // leaving that band for the heading row.
                 Vector2 topLeft = new Vector2(this.Pos.x - num, this.Pos.y + legendProps.Height * 0.5 - legendProps.ColumnHeaderSize);
-                Plot2DElement plot2Ds = Plot2DElement.GetPlot2DS(this.Foil);
+                Plot2DElement plot2Ds = Plot2DElement.GetPlotData2DFromFoil(this.Foil);
                 // The legend is drawn only when the foil has a 2D plot element whose settings ask
                 // for it; otherwise nothing is inserted for this element.
                 if (plot2Ds == null || !plot2Ds.Plot2DProps.DrawBoundaryLegend)
@@ -351,7 +349,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
 
         private void DrawRows(ViewMan2D viewMan, Vector2 topLeft, double[] xCoordinates)
         {
-            PsiDetail3DElement detail3Ds = PsiTherm3D.GetDetail3DS();
+            PsiDetail3DElement detail3Ds = PsiTherm3D.GetActivePsiDetail3DElement();
             if (detail3Ds == null)
                 return;
             BoundaryLegend3DProperties legendProps = this.BoundaryLegendProps;
@@ -535,7 +533,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
             try
             {
                 flag = doc.DisableAllViewMans(ViewManEnableToggleFlags.Plot2D | ViewManEnableToggleFlags.View2D);
-                Plot2DElement asPlot2D = Plot2DElement.GetAsPlot2D(objList);
+                Plot2DElement asPlot2D = Plot2DElement.GetPlotData2DFromList(objList);
                 if (asPlot2D != null)
                 {
                     IIBaseObjectEnumerator enumerator = objList.GetEnumerator();

@@ -1,7 +1,6 @@
 using System;
 using System.Text;
 
-using Brivelin.Base;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
@@ -11,13 +10,9 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
 
 using Brivelin.MeltaBex;
-using Brivelin.CyCore.Vu;
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Vu;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
-using Brivelin.GUI.DortaRo.Cursors;
-using Brivelin.GUI.DortaRo.Tools;
 
 using System.Windows.Forms;
 
@@ -59,7 +54,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
 
 
 			//--
-			PsiDetail3DElement dt = PsiTherm3D.GetDetail();
+			PsiDetail3DElement dt = PsiTherm3D.GetActivePsiDetail3DElement();
 
 			// Count stays 0 when details, results or the boundary list are missing; the calc type
 			// picks Psi or F-value results.
@@ -144,7 +139,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
 					return;
 				}
 
-				Plot2DElement sp = Plot2DElement.GetPlot2DElement(currentFoil);
+				Plot2DElement sp = Plot2DElement.GetPlotData2DFromFoil(currentFoil);
 				// Without a plot element on the foil the legend is not placed at all.
 				if (sp == null || sp.Plot2DProps == null) return;
 				if (!sp.Plot2DProps.DrawBoundaryLegend) sp.Plot2DProps.DrawBoundaryLegend = true;

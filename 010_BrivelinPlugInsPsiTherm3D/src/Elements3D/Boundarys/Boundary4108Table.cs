@@ -12,11 +12,8 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyCore;
 
-using DortaRo.Core;
-using DortaRo.Operations;
 using DortaRo.Elements;
 
-using DraraLio.Fem2DHeat.BC3;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 {

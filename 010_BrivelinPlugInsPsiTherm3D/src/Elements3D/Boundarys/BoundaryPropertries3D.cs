@@ -6,11 +6,8 @@ using System.Runtime.Serialization;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.DataProvider;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.StructuredProperties;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.AreaMethods.AutoAreaManager;
 using Brivelin.CyMath;
 using DortaRo.Elements.SlabElements;
 using Brivelin.CyNcStruct;
@@ -286,7 +283,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 
 			if (tgt == null)
 			{
-				throw new CyUtil.BaseArgumentException(HeatLossManager3D.SN, "destination");
+				throw new CyUtil.BaseArgumentException(ResourceHelper.GetString("CyCore.RefBaseObject.UI.IncorrectType"), "destination");
 			}
 
 			// Set the data of our base object.

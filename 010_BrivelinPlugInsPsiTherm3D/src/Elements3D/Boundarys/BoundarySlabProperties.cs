@@ -7,15 +7,10 @@ using DortaRo.Elements.SlabElements;
 using Brivelin.CyNcStruct;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.StructuredProperties;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.DataProvider;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyCore.UI;
 using Brivelin.CyMath;
 using Brivelin.MeltaBex.Geometry;
-using Brivelin.CyAEC.AreaMethods.AutoAreaManager;
-using Brivelin.CyGUI.StructuredProperties.PropertyManager;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 {
@@ -100,7 +95,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 
 			if (tgt == null)
 			{
-				throw new CyUtil.BaseArgumentException(DortaRo.MeTerm3D.ConstantSlabMethods.SN, "destination");
+				throw new CyUtil.BaseArgumentException(ResourceHelper.GetString("CyCore.RefBaseObject.UI.IncorrectType"), "destination");
 			}
 
 			// Set the data of our base object.
@@ -128,7 +123,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 
 			if (src == null)
 			{
-				throw new CyUtil.BaseArgumentException(DortaRo.MeTerm3D.ConstantSlabMethods.SN, "source");
+				throw new CyUtil.BaseArgumentException(ResourceHelper.GetString("CyCore.RefBaseObject.UI.IncorrectType"), "source");
 			}
 
 			// Set the data of our base object.

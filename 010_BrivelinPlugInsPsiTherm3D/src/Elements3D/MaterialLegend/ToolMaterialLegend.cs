@@ -6,7 +6,6 @@ using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PlugIns.PsiTherm3D.Printout;
-using Brivelin.CyAEC.Services;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.CyAEC.Materials;
@@ -45,7 +44,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
                 L = L.Clone() as MaterialLegend3DProperties;
 
             // Get material data
-            PsiDetail3DElement psi = PsiTherm3D.FindPsiDetail3DElement();
+            PsiDetail3DElement psi = PsiTherm3D.GetActivePsiDetail3DElement();
             // load materials to images
             List<MaterialItem> list = null;
             // If no PSI detail exists or the material search fails, the list stays null and the
@@ -149,7 +148,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
                     return;
                 }
 
-                Plot2DElement plotEle = Plot2DElement.FindPlot2DElement3DFirst( viewFoil );
+                Plot2DElement plotEle = Plot2DElement.GetPlotData2DFromFoil( viewFoil );
                 if( plotEle == null || plotEle.Plot2DProps == null )
                     return;
 

@@ -9,13 +9,9 @@ using Infragistics.Win;
 using Infragistics.Win.UltraWinTabControl;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath;
-using Brivelin.DortaRo;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
-using Brivelin.CyGUI.SelectionControls;
-using Brivelin.AEC.AECPlus;
 using Infragistics.Win.Misc;
-using Brivelin.PlugIns.PsiTherm3D.Processing3D;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue;
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages
 {
@@ -35,7 +31,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages
     {
       get
       {
-        PsiDetail3DElement Detail = PsiTherm3D.SelectedElement;
+        PsiDetail3DElement Detail = PsiTherm3D.GetActivePsiDetail3DElement();
         return Detail == null ? null : Detail.DetailProps;
       }
     }

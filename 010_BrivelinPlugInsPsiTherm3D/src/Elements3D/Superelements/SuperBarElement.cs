@@ -19,10 +19,7 @@ using Brivelin.CyCore.Graphics2D;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyGUI.Base;
-using Brivelin.DortaRo.Elements.SpaceElements;
-using Brivelin.DortaRo.Elements.BarElements;
 using Brivelin.AECPlus.Elements;
-using Brivelin.AECPlus.Elements.Roofs;
 using Brivelin.PlugIns.PsiTherm3D.Mesh;
 using Brivelin.PlugIns.PsiTherm3D.MathTools.VisibleSurfaceDetection;
 using Brivelin.CyNcStruct;
@@ -188,7 +185,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
             set { visibleSurfaces = value; }
         }
 
-        [AssignableProperty(typeof(ResourceHelper), "strDlgSuperBarElement3D", AssignablePropertyType.DialogPage)]
+        [AssignableProperty(typeof(ResourceHelper), "strDlgSuperBarElement3D", AssignablePropertyType.PageDialog)]
         public SuperElement3DProperties SuperProps
         {
             // Returns the first SuperElement3DProperties in the property list, or null if there is

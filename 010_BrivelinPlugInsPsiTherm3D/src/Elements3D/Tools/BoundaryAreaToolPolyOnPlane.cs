@@ -2,15 +2,11 @@ using System;
 using System.Windows.Forms;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.Tools.Commands;
-using Brivelin.CyCore.Tools.Snap;
-using Brivelin.CyCore.Tools.Qualifiers;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
-using Brivelin.Common.Utility;
 using Brivelin.MeltaBex.Public;
 using DortaRo.Common.Tools;
 using DortaRo.Elements.SlabElements;
@@ -101,7 +97,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 		protected override void OnBeforeInsertToDocument(AECElement aec)
 		{
 			//  Get active Psi detail
-			PsiDetail3DElement detail = PsiTherm3D.GetActiveDetail() as PsiDetail3DElement;
+			PsiDetail3DElement detail = PsiTherm3D.GetActivePsiDetail3DElement() as PsiDetail3DElement;
 
 			//  Add to this detail as child element
 			if (detail != null)

@@ -3,7 +3,6 @@ using System.Windows.Forms;
 
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Elements3D.GuidesBaseElements;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
@@ -13,17 +12,13 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex;
-using Brivelin.MeltaBex.Cursors;
-using Brivelin.MeltaBex.Nodes;
 using Brivelin.MeltaBex.Public;
-using Brivelin.CyWindows;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
 
 using DortaRo.Common;
 using DortaRo.Common.Tools;
 using DortaRo.Elements;
 using DortaRo.Elements.SlabElements;
-using DortaRo.Cursors;
 
 using Application = Brivelin.CyCore.Application;
 
@@ -79,7 +74,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 
 		protected override void AddDefaultExtProperties(SlabNcBaseElement slabEle, SlabNcBaseProperties slabProps)
 		{
-			BoundaryAreaToolPolyOnPlane.CopyDataToEle(this.DefaultProps, slabEle, slabProps);
+			BoundaryAreaToolPolyOnPlane.AddExtProperties(this.DefaultProps, slabEle, slabProps);
 		}
 
 		/// <summary>
@@ -88,7 +83,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 		/// </summary>
 		protected override void OnBeforeInsertToDocument(AECElement aec)
 		{
-			PsiDetail3DElement detail3d = PsiTherm3D.GetPsiDetail3DElement();
+			PsiDetail3DElement detail3d = PsiTherm3D.GetActivePsiDetail3DElement();
 			if (detail3d != null)
 			{
 				detail3d.AddChildElement(aec as IAECElement, false);
@@ -99,7 +94,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 		{
 			// Relies on DefaultProps[0] being the boundary properties added first in the
 			// constructor.
-			BoundaryAreaToolPolyOnPlane.CopyDataToEle(aec, this.DefaultProps[0] as BoundaryAreaProperties);
+			BoundaryAreaToolPolyOnPlane.CopyAreaProps(aec, this.DefaultProps[0] as BoundaryAreaProperties);
 		}
 
 		protected override Tool.Result ResetTool()
@@ -196,7 +191,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 
 		protected override void OnBeforeInsertToDocument(AECElement aec)
 		{
-			PsiDetail3DElement detail3d = PsiTherm3D.GetPsiDetail3DElement();
+			PsiDetail3DElement detail3d = PsiTherm3D.GetActivePsiDetail3DElement();
 			if (detail3d != null)
 			{
 				detail3d.AddChildElement(aec as IAECElement, false);
@@ -291,7 +286,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 
 		protected override void OnBeforeInsertToDocument(AECElement aec)
 		{
-			PsiDetail3DElement detail3d = PsiTherm3D.GetPsiDetail3DElement();
+			PsiDetail3DElement detail3d = PsiTherm3D.GetActivePsiDetail3DElement();
 			if (detail3d != null)
 			{
 				int res = detail3d.AddChildElement(aec as IAECElement, false);

@@ -4,7 +4,6 @@ using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Tools;
 
-using Brivelin.CyDataExchange;
 
 using Brivelin.CyMath;
 
@@ -67,7 +66,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 
 		protected override void OnBeforeInsertToDocument(AECElement aec)
 		{
-			PsiDetail3DElement parent = PsiTherm3D.CurrentMainAreaHost();
+			PsiDetail3DElement parent = PsiTherm3D.GetActivePsiDetail3DElement();
 			// Parent assignment is skipped when no main-area host exists.
 			if (parent != null) { int pid = parent.AddChildElement(aec, false); }
 		}

@@ -5,7 +5,6 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.CyCompat.CyAec;
 using Brivelin.CyCore.Text;
 using Brivelin.CyAEC.Elements;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Text;
@@ -150,7 +149,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 							return Result.OnlyDxPrio;
 						}
 
-						Plot2DElement planarSectionObject = Plot2DElement.GetPlotter(currentViewMap.ViewFoil);
+						Plot2DElement planarSectionObject = Plot2DElement.GetPlotData2DFromFoil(currentViewMap.ViewFoil);
 
 						if(planarSectionObject != null)
 						{
@@ -185,7 +184,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 						IViewMapGeo slicedViewMap = currentViewMap as IViewMapGeo;
 						if(slicedViewMap != null)
 						{
-							m_PlanarLabelObject = Plot2DElement.GetPlotter(slicedViewMap.ViewFoil.BaseObjectList);
+							m_PlanarLabelObject = Plot2DElement.GetPlotData2DFromList(slicedViewMap.ViewFoil.BaseObjectList);
 						}
 
 						// A first point with no section plot under it cancels the label.
@@ -199,7 +198,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 							startViewMap = currentViewMap;
 
 							// switch ON the display the wall labels
-							PsiDetail3DElement psiDetail3DElement = PsiTherm3D.GetPsiDetail3DElementActive();
+							PsiDetail3DElement psiDetail3DElement = PsiTherm3D.GetActivePsiDetail3DElement();
 							// Turns the detail's labels on when they are off, so the new label can
 							// be seen.
 							if (psiDetail3DElement.DetailProps.DrawLabels == false)
@@ -217,7 +216,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 								// work in.
 								System.Drawing.Point dcPoint = currentViewMap.WCtoDC(Points[0]);
 								m_startPoint = new Vector3(viewMap.CoordinateTransformation.DCtoViewManC(dcPoint));
-								TemperatureLabel.UpdateParams(m_PlanarLabelObject, m_startPoint, TextLabelProps, TextProps);
+								TemperatureLabel.UpdateItemText(m_PlanarLabelObject, m_startPoint, TextLabelProps, TextProps);
 
 								CursorTemperatureLabel cursor = this.cursor as CursorTemperatureLabel;
 								if(cursor != null)

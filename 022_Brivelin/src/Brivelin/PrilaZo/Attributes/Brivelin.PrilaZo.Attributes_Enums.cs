@@ -80,7 +80,9 @@ namespace Brivelin.PrilaZo.Attributes
     Comment,
     CyGUIDialogControlTag,
     Embed,
-    selectable
+    selectable,
+    Checkbox,
+    Table
   }
 
   #endregion
