@@ -1,0 +1,32 @@
+using System.Drawing;
+using A;
+
+namespace DraraLio.FVM
+{
+    /// <summary>
+    /// Makes the FVM solver, its materials and boundaries, which the library keeps internal, for
+    /// callers that work through the public interfaces.
+    /// </summary>
+    public static class FvmHeat
+    {
+        public static IFvmHeat2D CreateHeatSolver2D()
+        {
+            return AX.Create();
+        }
+
+        public static IFvmMaterial CreateMaterial()
+        {
+            return new HeatMaterial();
+        }
+
+        /// <summary>
+        /// (x, y) is the direction of the boundary line.
+        /// </summary>
+        public static IFvmBoundary CreateBoundary(double x, double y)
+        {
+            PX boundary = new PX();
+            boundary.ao = new PointF((float)x, (float)y);
+            return boundary;
+        }
+    }
+}
