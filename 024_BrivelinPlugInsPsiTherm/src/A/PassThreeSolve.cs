@@ -8,9 +8,11 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CyCore;
 using Brivelin.PlugIns.PsiTherm;
 using Brivelin.PlugIns.PsiTherm.Elements;
+using DraraLio;
 using DraraLio.FVM;
 
 using Euklid = Brivelin.CyMath.Geo2D;
+using ResourceHelper = Brivelin.PlugIns.PsiTherm.ResourceHelper;
 
 
 //////////////////////////////
@@ -623,7 +625,7 @@ class GridCollectorBase : ConductionTask {
       foreach (DraraLio.FVM.Topology.IFvmBCCellPair aBoundCell in BoundaryCells) {
         // Only two opposite corners come back; the other two are built so that BCCoords runs
         // around the rectangle, as the edge loop in NEPointIntersection expects.
-        aBoundCell.GetCoords(solver, ref BCCoords[0].x, ref BCCoords[0].y, ref BCCoords[2].x, ref BCCoords[2].y);
+        aBoundCell.GetCoords(solver, out BCCoords[0].x, out BCCoords[0].y, out BCCoords[2].x, out BCCoords[2].y);
         BCCoords[1].x = BCCoords[2].x;
         BCCoords[1].y =  BCCoords[0].y;
         BCCoords[3].x = BCCoords[0].x;
@@ -720,7 +722,7 @@ class GridCollectorBase : ConductionTask {
 				t.GC = gc;
 				bool first = false;
 				foreach (var poly in t.OP) {
-					foreach (IPoly2 ct in poly.Contours) {
+					foreach (Euklid.Poly2 ct in poly.Contours) {
 						foreach (Vector2 p in ct.Points) {
 							// The 1e-5 snap tolerance is finer than GridLinesRange, so points
 							// merge only when nearly identical.
