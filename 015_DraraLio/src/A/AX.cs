@@ -726,17 +726,22 @@ namespace A
                     }
                     else
                     {
+                        // A y line couples along its column: the cells below and above, over the
+                        // width.
+                        double face = direction == 'x' ? height : width;
+                        KX lineNext = direction == 'x' ? next : above;
+                        KX linePrev = direction == 'x' ? prev : below;
                         if (bc.am > 1e-08)
                         {
-                            diag -= bc.am * height;
+                            diag -= bc.am * face;
                         }
-                        if (next is GX)
+                        if (lineNext is GX)
                         {
-                            diag -= 1d / next.bm * height;
+                            diag -= 1d / (direction == 'x' ? lineNext.bm : lineNext.bn) * face;
                         }
-                        else if (prev is GX)
+                        else if (linePrev is GX)
                         {
-                            diag -= 1d / prev.bm * height;
+                            diag -= 1d / (direction == 'x' ? linePrev.bm : linePrev.bn) * face;
                         }
                     }
                 }
@@ -852,7 +857,7 @@ namespace A
                     PX bc = this.GetCellBoundary(cell as CX);
                     if (bc.am > 1e-08)
                     {
-                        right -= bc.al * bc.am * height;
+                        right -= bc.al * bc.am * (direction == 'x' ? height : width);
                     }
                     else
                     {
