@@ -419,7 +419,9 @@ namespace A
             // The timeStep argument is overwritten with 100, which acts as a pseudo time step.
             // Larger values weaken the pull toward the previous temperatures.
             timeStep = 100d;
-            int maxIterations = 1000;
+            // Each sweep takes the cells across its lines at their last values, so the field
+            // settles over more iterations than a single sweep direction needs.
+            int maxIterations = 100000;
             double maxDelta = 1e+09;
             double tolerance = 0.0001;
             int iteration = 1;
@@ -697,6 +699,8 @@ namespace A
                 double width = this.GetWidth(cell);
                 double height = this.GetHeight(cell);
                 double diag = 0d;
+                double acrossFlow = 0d;
+                double boundaryFace = 0d;
                 if (cell is GX)
                 {
                     // The x direction uses bm with height as the face length, and y uses bn with
@@ -715,6 +719,18 @@ namespace A
                     {
                         diag -= cell.bl * width * height / timeStep;
                     }
+                    // The couplings across the line (y neighbours of an x line, x neighbours of a
+                    // y line) enter at their current temperatures, so each sweep balances the
+                    // whole flow of the cell.
+                    foreach (KX side in direction == 'x' ? new KX[] { below, above } : new KX[] { prev, next })
+                    {
+                        if (side != null)
+                        {
+                            double across = direction == 'x' ? 1d / (cell.bn + side.bn) * width : 1d / (cell.bm + side.bm) * height;
+                            diag -= across;
+                            acrossFlow -= across * side.bi;
+                        }
+                    }
                     materialCells++;
                 }
                 else if (cell is CX)
@@ -726,22 +742,36 @@ namespace A
                     }
                     else
                     {
-                        // A y line couples along its column: the cells below and above, over the
-                        // width.
-                        double face = direction == 'x' ? height : width;
+                        // A boundary cell couples to its material neighbour: along the line (a y
+                        // line runs along its column) when it has one there, else across it at the
+                        // neighbour's current temperature; the surface conductance acts over the
+                        // same face. A cell with no material neighbour keeps its temperature.
                         KX lineNext = direction == 'x' ? next : above;
                         KX linePrev = direction == 'x' ? prev : below;
+                        KX acrossNext = direction == 'x' ? above : next;
+                        KX acrossPrev = direction == 'x' ? below : prev;
+                        if (lineNext is GX || linePrev is GX)
+                        {
+                            KX material = lineNext is GX ? lineNext : linePrev;
+                            boundaryFace = direction == 'x' ? height : width;
+                            diag -= 1d / (direction == 'x' ? material.bm : material.bn) * boundaryFace;
+                        }
+                        else if (acrossNext is GX || acrossPrev is GX)
+                        {
+                            KX material = acrossNext is GX ? acrossNext : acrossPrev;
+                            boundaryFace = direction == 'x' ? width : height;
+                            double across = 1d / (direction == 'x' ? material.bn : material.bm) * boundaryFace;
+                            diag -= across;
+                            acrossFlow -= across * material.bi;
+                        }
                         if (bc.am > 1e-08)
                         {
-                            diag -= bc.am * face;
+                            diag -= bc.am * boundaryFace;
                         }
-                        if (lineNext is GX)
+                        if (diag == 0d)
                         {
-                            diag -= 1d / (direction == 'x' ? lineNext.bm : lineNext.bn) * face;
-                        }
-                        else if (linePrev is GX)
-                        {
-                            diag -= 1d / (direction == 'x' ? linePrev.bm : linePrev.bn) * face;
+                            diag = -1d;
+                            acrossFlow = -cell.bi;
                         }
                     }
                 }
@@ -857,7 +887,7 @@ namespace A
                     PX bc = this.GetCellBoundary(cell as CX);
                     if (bc.am > 1e-08)
                     {
-                        right -= bc.al * bc.am * (direction == 'x' ? height : width);
+                        right -= bc.al * bc.am * boundaryFace;
                     }
                     else
                     {
@@ -870,7 +900,7 @@ namespace A
                     // diagonal term.
                     right += -cell.bi * cell.bl * width * height / timeStep;
                 }
-                rhs[k] = right;
+                rhs[k] = right + acrossFlow;
                 position++;
                 k++;
             }
