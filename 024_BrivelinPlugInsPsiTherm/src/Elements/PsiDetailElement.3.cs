@@ -20,6 +20,8 @@ using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 using Brivelin.PlugIns.PsiTherm.Properties;
 using Brivelin.PlugIns.PsiTherm.V2D;
+using Brivelin.PlugIns.PsiTherm.Mesh;
+using A;
 using AECPlus;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements
@@ -34,7 +36,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         /// Returns false when there are no super elements, when an exception is caught, or when an
         /// element is fully covered by others; results are still written in that last case.
         /// </summary>
-        internal bool PrepareFemInput(FemInput femInput, IView view)
+        internal bool PrepareFemInput(Mesh2D femInput, IView view)
         {
             bool hasDoublePolys = false;
 
@@ -42,10 +44,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             {
                 if (femInput == null)
                 {
-                    femInput = this.CreateFemInput();
+                    femInput = new Mesh2D(this);
                 }
 
-                femInput.OutmMsg("psi_lab_PartBoundConstructions", null);
+                femInput.SendMeshInfo("psi_lab_PartBoundConstructions", null);
 
                 BaseObjectCollList toVisualisate = new BaseObjectCollList();
                 foreach (BaseObject obj in this.Foil.BaseObjectList)
@@ -358,7 +360,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 #region Initialisierung der HdrRay - Objekte fuer die Elementanismeldungen
                 if (femInput != null)
                 {
-                    femInput.SuperElements.Clear();
+                    femInput.Modules.Clear();
 
                     foreach (BaseObject supElement in superElements)
                     {
@@ -366,8 +368,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                         SuperElementPoly supPolyElement = supElement as SuperElementPoly;
                         if (supPolyElement != null)
                         {
-                            FemSuperElement femSuperEl = new FemSuperElement(supPolyElement.SuperProps, supPolyElement.BoundPolys, supPolyElement, this.mesh2D);
-                            femInput.SuperElements.Add(femSuperEl);
+                            MV femSuperEl = new MV(supPolyElement.SuperProps, supPolyElement.BoundPolys, supPolyElement, this.mesh2D);
+                            femInput.Modules.Add(femSuperEl);
                         }
                         #endregion
 
@@ -375,8 +377,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                         SuperElementRect supRectElement = supElement as SuperElementRect;
                         if (supRectElement != null)
                         {
-                            FemSuperElement femSuperEl = new FemSuperElement(supRectElement.SuperProps, supRectElement.BoundPolys, supRectElement, this.mesh2D);
-                            femInput.SuperElements.Add(femSuperEl);
+                            MV femSuperEl = new MV(supRectElement.SuperProps, supRectElement.BoundPolys, supRectElement, this.mesh2D);
+                            femInput.Modules.Add(femSuperEl);
                         }
                         #endregion
 
@@ -394,8 +396,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                                     int subPolyIndex = subPoly.BoundPolys.Add(polyPart.Clone() as Poly2Ex);
                                 }
                                 Poly2Ex originalPoly = new Poly2Ex(new Poly2(subPoly.Polygon));
-                                FemSuperElement moduleEl = new FemSuperElement(subPoly.SuperProps, subPoly.BoundPolys, originalPoly, subPoly, this.mesh2D);
-                                femInput.SuperElements.Add(moduleEl);
+                                MV moduleEl = new MV(subPoly.SuperProps, subPoly.BoundPolys, originalPoly, subPoly, this.mesh2D);
+                                femInput.Modules.Add(moduleEl);
                             }
                         }
                         #endregion
@@ -405,7 +407,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                     // those from plain elements.
                     if (this.PsiProps.Modus == ePsiThermModus.psiTherm_Module)
                     {
-                        foreach (FemSuperElement superEl in femInput.SuperElements)
+                        foreach (MV superEl in femInput.Modules)
                         {
                             superEl.SuperProps.IsModule = true;
                         }
@@ -492,7 +494,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 if (femInput != null)
                 {
                     femInput.Boundaries.Clear();
-                    femInput.EffectiveBoundaries.Clear();
+                    femInput.SubBoundaries.Clear();
 
                     foreach (BaseObject boundaryObj in boundElements)
                     {
@@ -551,9 +553,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
                                     // Each segment is added to both lists with identical geometry,
                                     // so the two lists stay paired.
-                                    femInput.Boundaries.Add(new FemBoundaryLine(new Line2(boundP1, boundP2), i_RS, R_S, T_A, boundEl));
+                                    femInput.Boundaries.Add(new NE(new Line2(boundP1, boundP2), i_RS, R_S, T_A, boundEl));
                                     /*die effektiven Waerme- und Bezugstemperaturen*/
-                                    femInput.EffectiveBoundaries.Add(new FemBoundaryLine(new Line2(boundP1, boundP2), i_T, R_S_Akt, T_A_Akt, boundEl));
+                                    femInput.SubBoundaries.Add(new NE(new Line2(boundP1, boundP2), i_T, R_S_Akt, T_A_Akt, boundEl));
 
                                 }
                             }
@@ -613,9 +615,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                                         continue;
                                     }
 
-                                    femInput.Boundaries.Add(new FemBoundaryLine(new Line2(p1, p2), i_RSInt, R_SInt, R_SIntAkt, heatSourceElement));
+                                    femInput.Boundaries.Add(new NE(new Line2(p1, p2), i_RSInt, R_SInt, R_SIntAkt, heatSourceElement));
                                     /*die effektiven Waerme- und Bezugstemperaturen*/
-                                    femInput.EffectiveBoundaries.Add(new FemBoundaryLine(new Line2(p1, p2), i_RSExt, R_SExtAkt, T_AAkt, heatSourceElement));
+                                    femInput.SubBoundaries.Add(new NE(new Line2(p1, p2), i_RSExt, R_SExtAkt, T_AAkt, heatSourceElement));
                                 }
                             }
                         }
@@ -625,7 +627,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 #endregion Initialisierung der FemBoundaryObjekte fuer die HDRAY-Uebergabe
 
                 // U-values are computed after the boundaries are built.
-                femInput.OutmMsg("psi_lab_CalculateU", null);
+                femInput.SendMeshInfo("psi_lab_CalculateU", null);
                 BaseObjectCollList uSections = this.GetUValSectionElements();
 
                 for (int i = 0; i < uSections.Count; i++)

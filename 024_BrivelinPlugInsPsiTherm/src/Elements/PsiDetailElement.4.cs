@@ -560,7 +560,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
     bool BuildMesh(IView pView)
     {
       mesh2D.H(A.TF.L(53913), null);
-      if (!this.YL(mesh2D, pView))
+      if (!this.PrepareFemInput(mesh2D, pView))
         return false;
       if (!mesh2D.M())
         return false;
@@ -570,7 +570,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
     bool BuildOptimizedMesh(IView pView)
     {
       mesh2D.H(A.TF.L(53913), null);
-      if (!this.YL(mesh2D, pView))
+      if (!this.PrepareFemInput(mesh2D, pView))
         return false;
       if (!mesh2D.M())
         return false;
@@ -587,7 +587,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
     }
     internal void PrepareMesh(IView pView)
     {
-      bool f = this.YL(mesh2D, pView);
+      bool f = this.PrepareFemInput(mesh2D, pView);
     }
     internal void UpdateBoundContur()
     {
@@ -601,10 +601,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
       {
         // The solver variant depends on the calculation type, psi value or f value.
         case ePsiThermTypeOfCalculation.psiValue:
-          FvmHeat2D = this.Mesh.P(A.FE.L);
+          FvmHeat2D = this.Mesh.CreateFvmHeat(A.FE.L);
           break;
         case ePsiThermTypeOfCalculation.fValue:
-          FvmHeat2D = this.Mesh.P(A.FE.M);
+          FvmHeat2D = this.Mesh.CreateFvmHeat(A.FE.M);
           break;
       }
       return RT;

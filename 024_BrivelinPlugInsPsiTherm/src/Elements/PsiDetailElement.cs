@@ -906,7 +906,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
 		private IFvmHeat2D fvmHeat;
 
-		private MeshMap2D mesh2D;
+		private Mesh.Mesh2D mesh2D;
 
 		private PsiThermCalcProtocol protoForm;
 

@@ -206,15 +206,15 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             if (detail.Mesh == null)
             {
                 // The worker arguments are handed to the mesh.
-                Mesh2D theMesh = new Mesh2D(detail,_currentView, e);
-                theMesh.MyProgress += new Mesh2D.MyMeshProgressEventHandler(this.Mesh2D_MyProgress);
+                Mesh2D theMesh = new A.GridCollectorBase(detail, _currentView, e);
+                theMesh.SendeMeshInfo += new Mesh2D.Mesh2DEventHandler(this.Mesh2D_MyProgress);
 
                 // Assigned before generation so the detail holds the mesh even when contour
                 // meshing fails.
                 detail.Mesh = theMesh;
 
-                theMesh.CreateScenario();
-                if (!theMesh.CreateMeshFromContour())
+                detail.PrepareFemInput(theMesh, _currentView);
+                if (!theMesh.Mesh())
                 {
                     string prt = ResourceHelper.GetString("TN_MeshGenerationCanceledOrNotPossible");
                     string prt1 = ResourceHelper.GetString("TT_Mesh2DGeneration");
@@ -233,11 +233,11 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             switch (detail.PsiProps.CalcType)
             {
                 case ePsiThermTypeOfCalculation.psiValue:
-                    detail.FvmHeat2D = detail.Mesh.GetExample(FE.L);
+                    detail.FvmHeat2D = detail.Mesh.CreateFvmHeat(A.FE.L);
                     detail.ResultsPsiCalc = new ResultPsiValuesClass();
                     break;
                 case ePsiThermTypeOfCalculation.fValue:
-                    detail.FvmHeat2D = detail.Mesh.GetExample(FE.M);
+                    detail.FvmHeat2D = detail.Mesh.CreateFvmHeat(A.FE.M);
                     detail.ResultsFValCalc = new ResultFValuesClass();
                     break;
             }

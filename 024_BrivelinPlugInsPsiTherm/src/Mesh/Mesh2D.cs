@@ -171,7 +171,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             {
                 return;
             }
-            psidetail.YL(this, view);
+            psidetail.PrepareFemInput(this, view);
         }
 
         /// <summary>
