@@ -12,7 +12,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 using Brivelin.PlugIns.PsiTherm.V2D;
-using MeFEM;
 using DraraLio.FVM;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements
