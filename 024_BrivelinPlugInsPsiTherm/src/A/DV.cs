@@ -24,7 +24,7 @@ namespace A
     private BaseObject selectedObject;
     private YV documentView;
     private IContainer components;
-    private CV elementView;
+    private L2DView elementView;
     private Infragistics.Win.Misc.UltraGroupBox viewGroupBox;
     private Infragistics.Win.Misc.UltraGroupBox boundaryGroupBox;
     private DataGridView boundaryGrid;
@@ -39,7 +39,7 @@ namespace A
     public DV()
     {
       InitializeComponent();
-      elementView.L += new CV.KV(OnSetVisibility);
+      elementView.PMEventHandler += new L2DView.PMEvent(OnSetVisibility);
     }
 
     /// <summary>
@@ -171,7 +171,7 @@ namespace A
           int int32 = Convert.ToInt32(cell.Value);
           BoundaryElement tag = row.Tag as BoundaryElement;
           tag.BoundProps.RoomNumber = int32;
-          elementView.M((BaseObject) tag);
+          elementView.Selected((BaseObject) tag);
           elementView.Refresh();
         }
         catch (Exception ex)
@@ -195,9 +195,9 @@ namespace A
       {
         BaseObject other = (BaseObject) obj;
         if (!other.Equals(selected))
-          elementView.T(other);
+          elementView.Deselected(other);
       }
-      elementView.M(selected);
+      elementView.Selected(selected);
     }
 
     private void ShowAllBoundaries()
@@ -205,7 +205,7 @@ namespace A
       foreach (object obj in documentView.P)
       {
         BaseObject boundary = (BaseObject) obj;
-        elementView.M(boundary);
+        elementView.Selected(boundary);
       }
     }
 
@@ -272,7 +272,7 @@ namespace A
     private void InitializeComponent()
     {
       viewGroupBox = (new Infragistics.Win.Misc.UltraGroupBox());
-      elementView = (new CV());
+      elementView = (new L2DView());
       boundaryGroupBox = (new Infragistics.Win.Misc.UltraGroupBox());
       resetRoomsButton = (new Infragistics.Win.Misc.UltraButton());
       boundaryGrid = (new DataGridView());

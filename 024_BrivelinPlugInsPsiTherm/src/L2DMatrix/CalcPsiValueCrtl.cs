@@ -23,7 +23,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
         private IContainer components = null;
         private SplitContainer splitContainer1;
         private UltraGroupBox ultraGroupBox1;
-        private CV cV;
+        private L2DView cV;
         private UltraTabControl ultraTabControl1;
         private UltraTabSharedControlsPage ultraTabSharedControlsPage1;
         private UltraTabPageControl ultraTabPageControl1;
@@ -39,7 +39,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
         {
             InitializeComponent();
             // Subscribed after InitializeComponent because cV is created there.
-            cV.VisibilityChanged+=new CV.VisibilityChangedHandler(cV_VisibilityChanged);
+            cV.PMEventHandler+=new L2DView.PMEvent(cV_VisibilityChanged);
         }
 
         private void cV_VisibilityChanged(Visibility visibility, PsiDetailProperties psiProperties)
@@ -145,7 +145,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             }
         }
 
-        internal CV c_
+        internal L2DView c_
         {
             get { return this.cV; }
         }
@@ -177,7 +177,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             this.ultraTabControl1 = new UltraTabControl();
             this.ultraTabSharedControlsPage1 = new UltraTabSharedControlsPage();
             this.ultraGroupBox1 = new UltraGroupBox();
-            this.cV = new CV();
+            this.cV = new L2DView();
             this.ultraTabPageControl1.SuspendLayout();
             this.ultraTabPageControl2.SuspendLayout();
             this.ultraTabPageControl3.SuspendLayout();
