@@ -248,7 +248,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 {
                     // The result base is set to 1 only after a successful solve; on failure the
                     // fresh result object keeps its defaults.
-                    if (detail.FvmHeat2D.Solve(eIFvmHeat2DSolveType.PrepareFemProcess_Solve))
+                    if (detail.FvmHeat2D.Solve(eIFvmHeat2DSolveType.staedy_tri_diagonal))
                     {                    
                         if (detail.ResultsPsiCalc != null)
                         {
