@@ -558,30 +558,30 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
     }
     bool BuildMesh(IView pView)
     {
-      mesh2D.H(A.TF.L(53913), null);
+      mesh2D.SendMeshInfo(A.TF.L(53913), null);
       if (!this.PrepareFemInput(mesh2D, pView))
         return false;
-      if (!mesh2D.M())
+      if (!mesh2D.Mesh())
         return false;
-      mesh2D.H(A.TF.L(53944), null);
+      mesh2D.SendMeshInfo(A.TF.L(53944), null);
       return true;
     }
     bool BuildOptimizedMesh(IView pView)
     {
-      mesh2D.H(A.TF.L(53913), null);
+      mesh2D.SendMeshInfo(A.TF.L(53913), null);
       if (!this.PrepareFemInput(mesh2D, pView))
         return false;
-      if (!mesh2D.M())
+      if (!mesh2D.Mesh())
         return false;
       // The extra optimization step runs only when it is enabled in the properties; if it fails,
       // the whole build fails.
       if (PsiProps.CalcAdaptiveTopologyOptimization)
       {
-        if (!mesh2D.apk())
+        if (!mesh2D.RefineMesh())
           return false;
       }
-      mesh2D.U();
-      mesh2D.H(A.TF.L(53944), null);
+      mesh2D.FixElements();
+      mesh2D.SendMeshInfo(A.TF.L(53944), null);
       return true;
     }
     internal void PrepareMesh(IView pView)

@@ -71,7 +71,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
 
             // Check for heat sources
             bool hasHeatSource = false;
-            using (List<MV>.Enumerator me = mesh2D.hx.GetEnumerator())
+            using (List<MV>.Enumerator me = mesh2D.Modules.GetEnumerator())
             {
                 while (me.MoveNext())
                 {
@@ -149,7 +149,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
             // so that earlier sum is printed nowhere and used nowhere.
             double GetRsFactor = 0.0;
 
-            foreach (NE node in mesh2D.ia)
+            foreach (NE node in mesh2D.Boundaries)
             {
                 BoundaryFlowEntry be = SearchSector(boundFlowList, node);
 
