@@ -12,7 +12,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 using Brivelin.PlugIns.PsiTherm.V2D;
-using MeFEM;
 using DraraLio.FVM;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements
@@ -559,35 +558,35 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
     }
     bool BuildMesh(IView pView)
     {
-      mesh2D.H(A.TF.L(53913), null);
-      if (!this.YL(mesh2D, pView))
+      mesh2D.SendMeshInfo(A.TF.L(53913), null);
+      if (!this.PrepareFemInput(mesh2D, pView))
         return false;
-      if (!mesh2D.M())
+      if (!mesh2D.Mesh())
         return false;
-      mesh2D.H(A.TF.L(53944), null);
+      mesh2D.SendMeshInfo(A.TF.L(53944), null);
       return true;
     }
     bool BuildOptimizedMesh(IView pView)
     {
-      mesh2D.H(A.TF.L(53913), null);
-      if (!this.YL(mesh2D, pView))
+      mesh2D.SendMeshInfo(A.TF.L(53913), null);
+      if (!this.PrepareFemInput(mesh2D, pView))
         return false;
-      if (!mesh2D.M())
+      if (!mesh2D.Mesh())
         return false;
       // The extra optimization step runs only when it is enabled in the properties; if it fails,
       // the whole build fails.
       if (PsiProps.CalcAdaptiveTopologyOptimization)
       {
-        if (!mesh2D.apk())
+        if (!mesh2D.RefineMesh())
           return false;
       }
-      mesh2D.U();
-      mesh2D.H(A.TF.L(53944), null);
+      mesh2D.FixElements();
+      mesh2D.SendMeshInfo(A.TF.L(53944), null);
       return true;
     }
     internal void PrepareMesh(IView pView)
     {
-      bool f = this.YL(mesh2D, pView);
+      bool f = this.PrepareFemInput(mesh2D, pView);
     }
     internal void UpdateBoundContur()
     {
@@ -601,10 +600,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
       {
         // The solver variant depends on the calculation type, psi value or f value.
         case ePsiThermTypeOfCalculation.psiValue:
-          FvmHeat2D = this.Mesh.P(A.FE.L);
+          FvmHeat2D = this.Mesh.CreateFvmHeat(A.FE.L);
           break;
         case ePsiThermTypeOfCalculation.fValue:
-          FvmHeat2D = this.Mesh.P(A.FE.M);
+          FvmHeat2D = this.Mesh.CreateFvmHeat(A.FE.M);
           break;
       }
       return RT;
