@@ -1,7 +1,6 @@
 using System;
 using System.Drawing;
 using Brivelin.MeltaBex.Renderer;
-using Brivelin.MeltaBex.Renderer.Fonts;
 using System.Windows.Forms;
 
 namespace Brivelin.PlugIns.Diagnostics

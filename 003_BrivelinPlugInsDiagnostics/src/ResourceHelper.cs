@@ -36,19 +36,33 @@ namespace Brivelin.PlugIns.Diagnostics
 		{
 			// The stored image is copied into a new Bitmap, so callers may dispose the result
 			// without affecting the cached resource.
-			return new Bitmap((Image) Bitmaps.GetObject(name));
+			// The image resources are not in the sources: a missing one is a blank placeholder.
+			try { return new Bitmap((Image) Bitmaps.GetObject(name)); }
+			catch (MissingManifestResourceException) { return new Bitmap(16, 16); }
 		}
 		
 		public	static string GetString(string name)
 		{
-			return Resources.GetString(name);
+			// The string resources are not in the sources: without them the name comes back.
+			try { return Resources.GetString(name); }
+			catch (MissingManifestResourceException) { return name; }
 		}
 		
 		public	static Guid GetGuid(string guidName)
 		{
 			// The resource string must be in a form Guid accepts, otherwise the constructor
 			// throws.
-			return new Guid(Guids.GetString(guidName));
+			// The GUID resources are not in the sources: without them the GUID is made from the name.
+			try { return new Guid(Guids.GetString(guidName)); }
+			catch (MissingManifestResourceException) { return NameGuid(guidName); }
+		}
+
+		private static Guid NameGuid(string name)
+		{
+			using (System.Security.Cryptography.MD5 md5 = System.Security.Cryptography.MD5.Create())
+			{
+				return new Guid(md5.ComputeHash(System.Text.Encoding.UTF8.GetBytes(name)));
+			}
 		}
 	}
 }

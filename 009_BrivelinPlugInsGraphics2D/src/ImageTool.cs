@@ -4,16 +4,13 @@ using Brivelin.CyMath;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.IO;
 using Brivelin.CyGUI;
-using Brivelin.CyGUI.Controls.TreeView;
 using Brivelin.CyNcStruct;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Application;
+using static Brivelin.CyCore.Application;
 using Brivelin.CyCore.Serialization;
-using Brivelin.CyCore.Internal;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Graphics2D;
 using System.Drawing;
-using Brivelin.CyCore.Bitmaps;
 
 namespace Brivelin.PlugIns.Graphics2D
 {

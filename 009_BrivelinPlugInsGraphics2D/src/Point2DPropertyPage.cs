@@ -7,10 +7,8 @@ using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
-using Brivelin.CyGUI.Controls.TreeView;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyGUI.Controls.ColorSelection;
-using Brivelin.CyGUI.Dialogs;
 
 namespace Brivelin.PlugIns.Graphics2D
 {

@@ -2,13 +2,11 @@ using Brivelin.CyGUI;
 using Brivelin.CyMath;
 using Brivelin.PrilaZo;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Commands;
-using Brivelin.CyCore.Application;
+using static Brivelin.CyCore.Application;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Serialization;
-using Brivelin.CyCore.Internal;
 
 using Brivelin.CyCore.Graphics2D;
 

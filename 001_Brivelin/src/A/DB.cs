@@ -1,16 +1,9 @@
 using System;
 using System.Collections.Generic;
 using System.Drawing;
-using Brivelin.AEC.AEC;
-using Brivelin.AEC.AEC.Behaviors;
-using Brivelin.AEC.AEC.UI;
-using Brivelin.AEC.Area;
-using Brivelin.AEC.Area.Areas;
-using Brivelin.AEC.Text;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.V2D.ViewTools;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
@@ -160,7 +153,7 @@ namespace A
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             return false;
         }
@@ -193,7 +186,7 @@ namespace A
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
                 return Color.Black;
             }
         }
@@ -249,7 +242,7 @@ namespace A
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -285,7 +278,7 @@ namespace A
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -340,7 +333,7 @@ namespace A
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -391,7 +384,7 @@ namespace A
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -432,7 +425,7 @@ namespace A
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -470,7 +463,7 @@ namespace A
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -507,7 +500,7 @@ namespace A
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -545,7 +538,7 @@ namespace A
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -603,7 +596,7 @@ namespace A
             }
             catch (System.Exception e1)
             {
-                Logging.Log(this, e1.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e1.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -689,7 +682,7 @@ namespace A
             }
             catch (System.Exception e1)
             {
-                Logging.Log(this, e1.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e1.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -722,7 +715,7 @@ namespace A
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -760,7 +753,7 @@ namespace A
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }

@@ -11,7 +11,7 @@ using Brivelin.CyGUI.Drawing;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyMath.Collections;
 using Brivelin.PrilaZo;
-using Brivelin.CyCore.Application;
+using static Brivelin.CyCore.Application;
 using Brivelin.PlugIns.Graphics2D.Tools;
 
 namespace Brivelin.PlugIns.Graphics2D.Cursors

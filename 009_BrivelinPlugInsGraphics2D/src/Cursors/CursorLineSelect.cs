@@ -7,8 +7,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using System.Drawing;
 using System.Collections;
-using Brivelin.PlugIns.Graphics2D.Flags;
-using Brivelin.CyCore.Base;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.PrilaZo;

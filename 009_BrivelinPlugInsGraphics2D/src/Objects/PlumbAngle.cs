@@ -2,13 +2,9 @@
 
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Attributes;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Guides;
-using Brivelin.CyCore.Widgets;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Dialogs;
-using Brivelin.CyGUI.Validation;
 using Brivelin.CyMath;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;

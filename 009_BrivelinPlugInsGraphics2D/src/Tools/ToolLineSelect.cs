@@ -4,17 +4,14 @@ using System.Text;
 using Brivelin.CyCore.Tools;
 using System.Windows.Forms;
 using Brivelin.CyMath;
-using Brivelin.PlugIns.Graphics2D.Properties;
 using Brivelin.PlugIns.Graphics2D.Objects;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.PlugIns.Graphics2D.Cursors;
 using Brivelin.PrilaZo;
-using Brivelin.CyCore.Structs;
 
 using Brivelin.CyCore.Graphics3D;
-using Brivelin.CyAEC.Objects;
 using Brivelin.AECPlus.Tools;
 using Brivelin.PlugIns;
 using Brivelin.CyCore.Cursors;

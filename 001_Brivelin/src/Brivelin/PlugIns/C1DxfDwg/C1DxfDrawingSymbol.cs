@@ -10,7 +10,6 @@ using Brivelin.CyCore.Collections ;
 using Brivelin.CyCore.Graphics2D ;
 using Brivelin.CyCore.Tools ;
 using Brivelin.CyCore.V2D ;
-using Brivelin.CyCore.Command ;
 using Brivelin.CyMath ;
 using Brivelin.CyGUI.Base ;
 

@@ -10,22 +10,13 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Graphics3D;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.UI;
-using Brivelin.CyCore.Utils;
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.V3D;
 using Brivelin.CyCore.Views;
-using Brivelin.CyCore.Attributes;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
-using Brivelin.CyGUI.Docking;
-using Brivelin.CyGUI.Editors;
-using Brivelin.CyGUI.Forms;
-using Brivelin.CyGUI.GridView;
-using Brivelin.CyGUI.InfGrid;
 using A;
 using C = A.KB;
 
@@ -103,7 +94,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
                 this.converter = new DB(this.view, this.cadViewer.Image, num);
                 CADImage image = this.cadViewer.Image;
                 CADEntityProc cADEntityProc = new CADEntityProc(this.ProcessEntity);
-                CADIterate iterOpt = this.converter.L;
+                CADIterate iterOpt = this.converter.CADIterate;
                 // AutoInsert is set before iterating so that entities nested in inserts are
                 // included in the iteration.
                 image.Converter.AutoInsert = true;
@@ -170,7 +161,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
                     return false;
                 }
 
-                this.converter.L(entity);
+                this.converter.CADEntToV2DObj(entity);
                 return true;
             }
             catch (Exception ex)
@@ -189,7 +180,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
             {
                 if (this.converter != null)
                 {
-                    return this.converter.j;
+                    return this.converter.DV2DObjList;
                 }
 
                 return null;

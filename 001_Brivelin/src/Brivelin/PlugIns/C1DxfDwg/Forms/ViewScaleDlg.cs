@@ -290,7 +290,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
                     //
                     //Calculate view extents..
                     //
-                    ImportDlg2.CalculateImageViewSize(cyView, scalefactor,
+                    ImportDlg2.ComputeViewSize(cyView, scalefactor,
                         m_image.PureExtents.Width,
                         m_image.PureExtents.Height,
                         out m_imageViewSize,

@@ -1,0 +1,79 @@
+using Brivelin.CyCore;
+using Brivelin.CyCore.Collections;
+using Brivelin.CyCore.Cursors;
+using Brivelin.CyCore.Graphics2D;
+using Brivelin.CyCore.Tools;
+using Brivelin.CyMath;
+
+namespace Brivelin.PlugIns.Graphics2D
+{
+	/// <summary>
+	/// Line tool: the two points given become a line with the line properties last chosen.
+	/// </summary>
+	public class LineTool : ToolTwoPoints
+	{
+		private Line2DProperties L;
+
+		public LineTool(Document doc, BFoil foil, string undoText, Cursor cursor, ExclusiveMode exclusiveMode)
+			: base(doc, foil, undoText, cursor, exclusiveMode)
+		{
+			this.restrictToWorkingPlane = false;
+			L = CyCore.Application.BaseProps.FindBaseProperties(typeof(BaseLine), 0) as Line2DProperties;
+			if (L == null)
+			{
+				L = new Line2DProperties(typeof(BaseLine), 0);
+			}
+			if (cursor == null)
+			{
+				CreateCursor();
+			}
+		}
+
+		protected virtual void CreateCursor()
+		{
+			cursor = new CursorStandard(this, CursorStandard.CursorType.RubberLine);
+		}
+
+		protected override Tool.Result TransferPoint(Vector3 point)
+		{
+			Tool.Result result = base.TransferPoint(point);
+			if (result == Tool.Result.Done)
+			{
+				CreateLineAndInsert();
+			}
+			return result;
+		}
+
+		protected virtual void CreateLineAndInsert()
+		{
+			this.UpdateAllViews();
+
+			bool viewSpecific = false;
+			ViewMan2D vm2 = startViewMap.ViewMan as ViewMan2D;
+			if (vm2 != null)
+			{
+				viewSpecific = vm2.PrefersViewSpecific;
+			}
+
+			BaseLine newLine = new BaseLine(this.document, viewSpecific, StartPoint, CurrentPoint, L);
+			if (newLine.IsViewSpecific)
+			{
+				document.InsertExclusively(newLine, startViewMap, this.undoText);
+			}
+			else
+			{
+				document.Insert(newLine, foil, this.undoText);
+			}
+		}
+
+		public override BasePropertiesCollList Properties
+		{
+			get
+			{
+				BasePropertiesCollList colProps = new BasePropertiesCollList();
+				colProps.Add(L);
+				return colProps;
+			}
+		}
+	}
+}
