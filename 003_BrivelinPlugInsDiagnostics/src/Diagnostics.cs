@@ -7,6 +7,7 @@ using System.Security.Cryptography;
 
 using Brivelin.DalraVel;
 using Brivelin.CyCore;
+using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.PlugIn;
 using Brivelin.PrilaZo;
 

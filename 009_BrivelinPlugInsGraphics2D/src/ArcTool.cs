@@ -40,7 +40,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 		/// </summary>
 		void FinishArc() {
 
-			this.UpdateAllViews();
+			this.UpdateAllViews(ViewUpdateReason.ClearCursor);
 
 			ViewMan2D vm2 = startViewMap.ViewMan as ViewMan2D;
 			if (vm2 == null) {
@@ -56,7 +56,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 
 				// The first two points span the diameter, so the center is their midpoint; points
 				// two and three give the start and end of the arc.
-				case ArcType.From2Points: {
+				case ArcType.ThreePointsDiameter: {
 					Vector3 center = this.Points[0].MidPoint(this.Points[1]);
 					double diameter = center.GetDistanceTo(Points[1]);
 					Arc3 arc = new Arc3(center, diameter, diameter, Points[1], Points[2], normal);
@@ -71,7 +71,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 				}
 				break;
 
-				case ArcType.CenterArc: {
+				case ArcType.ThreePointsRadius: {
 					// the first point is the center, the second one defines the radius
 					double radius = this.Points[0].GetDistanceTo(this.Points[1]);
 					Arc3 arc = new Arc3(this.Points[0], radius, radius, Points[1], Points[2], normal);
@@ -86,7 +86,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 				}
 				break;
 
-				case ArcType.From3Points: {
+				case ArcType.ThreePoints: {
 					// The three points are projected into 2D view coordinates so the circle
 					// through them can be computed in the plane.
 					Vector2 p1 = new Vector2(vm2.WCtoViewManC(this.Points[0]));
@@ -140,7 +140,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 				this.Count = 0;
 			}
 
-			return Tool.Result.Success;
+			return Tool.Result.GoOn;
 		}
 
 		// IPropertiable

@@ -54,7 +54,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 
 		void FinishCircle() {
 
-			this.UpdateAllViews();
+			this.UpdateAllViews(ViewUpdateReason.ClearCursor);
 
 			// Identity by default, so the circle normal is the world Z axis when the start view is
 			// not a 2D view.
@@ -71,7 +71,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 
 				// Despite the case name, the first point is the center and the radius is its
 				// distance to the second point, e.g. (0,0) and (3,4) give radius 5.
-				case CircleType.From2PointsDiameter: 
+				case CircleType.TwoPointsDiameter: 
 					{
 						// the first point is the center, the radius is the distance between start & end
 						double radius = this.Points[0].GetDistanceTo(this.Points[1]);
@@ -90,7 +90,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 
 				// Despite the case name, the two points span a diameter: (0,0) and (6,0) give
 				// center (3,0) and radius 3.
-				case CircleType.From2PointsRadius:
+				case CircleType.TwoPointsRadius:
 					{
 						// compute circle radius first (distance between center/middle point and radius point(s)
 						Vector3 center = this.Points[0].MidPoint(this.Points[1]);
@@ -109,7 +109,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 					break;
 					
 				// vm2 is used here without a null check, so this case needs a 2D start view.
-				case CircleType.From3Points: 
+				case CircleType.ThreePoints: 
 					{
 						Vector2 vStart = new Vector2 (vm2.WCtoViewManC(this.Points[0]));
 						Vector2 vSecond = new Vector2 (vm2.WCtoViewManC(this.Points[1]));
@@ -156,7 +156,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 				this.Points.Clear();
 				this.Count = 0;
 			}
-			return CyCore.Tools.Tool.Result.Success;
+			return CyCore.Tools.Tool.Result.GoOn;
 		}
 
 		// IPropertiable

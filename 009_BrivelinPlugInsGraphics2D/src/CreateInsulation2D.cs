@@ -1,4 +1,5 @@
 using Brivelin.CyCore;
+using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
@@ -57,7 +58,7 @@ namespace Brivelin.PlugIns.Graphics2D
 		
 		protected override void CreateLineAndInsert()
 		{
-			this.UpdateAllViews();
+			this.UpdateAllViews(ViewUpdateReason.ClearCursor);
 
 			bool viewSpecific = false;
 			// Anything that is not a 2D view falls back to an object that is not view specific.
@@ -134,7 +135,7 @@ namespace Brivelin.PlugIns.Graphics2D
 		/// the rectangle.
 		/// </summary>
 		public InsulationRectTool(Document doc, BFoil foil, string undoText, int nPoints, ToolRectangle.RectType rectType)
-			: base(doc, foil, undoText, null, ExclusiveMode.None, nPoints, rectType)
+			: base(doc, foil, undoText, null, ExclusiveMode.Exclusive, nPoints, rectType)
 		{
 			this.restrictToWorkingPlane = false;
 			
@@ -192,7 +193,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 				// Only two points are passed here, but CreateBaseInsulation reads points[2], so
 				// this path depends on an override that needs just two.
-				case ToolRectangle.RectType.Orthogonal :
+				case ToolRectangle.RectType.TwoPoints :
 				{
 					Vector3List points = new Vector3List(new Vector3[]{this.Points[0], this.Points[1]});
 
@@ -212,7 +213,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 					break;	
 				}
-				case ToolRectangle.RectType.ByOneSide:
+				case ToolRectangle.RectType.ThreePoints:
 				{
 
 					// The third click is dropped perpendicularly onto the first side; the offset
@@ -283,7 +284,7 @@ namespace Brivelin.PlugIns.Graphics2D
 		{
 			// The rectangle is built only when the base class reports that all points are
 			// collected; the points are reset whether or not insertion succeeded.
-			if (base.TransferPoint(point) == Result.Finished)
+			if (base.TransferPoint(point) == Result.Done)
 			{
 				bool ok = AddInsulationJO();
 				Points.Clear();
@@ -291,7 +292,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			}
 
-			return CyCore.Tools.Tool.Result.Success;
+			return CyCore.Tools.Tool.Result.GoOn;
 		}
 	}
 	//////////////////////////////////////////////////////////////////////

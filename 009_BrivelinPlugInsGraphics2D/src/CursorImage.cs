@@ -40,7 +40,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 				ImageTool tool = Tool as ImageTool;
 				if (tool != null) {
 					switch (tool.Type) {
-						case ToolRectangle.RectType.Orthogonal:
+						case ToolRectangle.RectType.TwoPoints:
 							if (tool.Count > 0) {
 								//draw the selection rectangle
 								Point start = viewMap.WCtoDC(tool.StartPoint);
@@ -49,7 +49,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 							}
 							break;
 
-						case ToolRectangle.RectType.ByOneSide:
+						case ToolRectangle.RectType.ThreePoints:
 							// After the first click only the first side is previewed, as a line to
 							// the mouse.
 							if (tool.Count == 1) {

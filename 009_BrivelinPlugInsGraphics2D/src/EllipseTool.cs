@@ -35,7 +35,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 		private void InsertEllipse()
 		{
-			UpdateAllViews(ViewUpdateReason.Standard);
+			UpdateAllViews(ViewUpdateReason.ClearCursor);
 
 			// The identity matrix is the fallback when the start view is not a 2D view; the Axes
 			// case then uses untransformed points.
@@ -52,7 +52,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			}
 			switch (Type)
 			{
-				case EllipseType.Radius:
+				case EllipseType.TwoPointsRadius:
 				{
 					// Extents are measured in view coordinates so the axes follow the screen
 					// directions, while the centre stays in world coordinates.
@@ -74,7 +74,7 @@ namespace Brivelin.PlugIns.Graphics2D
 					document.Insert(bc, foil, undoText);
 					return;
 				}
-				case EllipseType.Diameter:
+				case EllipseType.TwoPointsDiameter:
 				{
 					Vector2 vector3 = new Vector2(viewMan2D.WCtoViewManC(Points[0]));
 					Vector2 vector4 = new Vector2(viewMan2D.WCtoViewManC(Points[1]));
@@ -93,7 +93,7 @@ namespace Brivelin.PlugIns.Graphics2D
 					document.Insert(bc, foil, undoText);
 					return;
 				}
-				case EllipseType.Axes:
+				case EllipseType.ThreePoints:
 				{
 					Vector3 vector6 = Points[0].Transformed(ee);
 					Vector3 vector7 = Points[1].Transformed(ee);
@@ -133,7 +133,7 @@ namespace Brivelin.PlugIns.Graphics2D
 				Count = 0;
 			}
 			// The result is returned on every call, even while points are still being collected.
-			return Result.ContinueDifferentTool;
+			return Result.GoOn;
 		}
 
 		/// <summary>

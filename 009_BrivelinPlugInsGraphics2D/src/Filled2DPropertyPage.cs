@@ -85,11 +85,11 @@ namespace Brivelin.PlugIns.Graphics2D
 			// This guard stops re-entry while editor values are being set, which can raise change
 			// events that call back here.
 			if (updatingDialogData == true)
-				return UpdateDialogDataResult.Ok;
+				return UpdateDialogDataResult.NoOperation;
 
 			Filled2DProperties filled2DProperties = this.Data as Filled2DProperties;
 			if (filled2DProperties == null)
-				return UpdateDialogDataResult.Failed;
+				return UpdateDialogDataResult.DataTypeInvalid;
 
 			updatingDialogData = true;
 
@@ -102,7 +102,7 @@ namespace Brivelin.PlugIns.Graphics2D
 				sizeHeight.Value = filled2DProperties.Height;
 				sizeAngle.Value = filled2DProperties.Angle;
 
-				result = UpdateDialogDataResult.Changed;
+				result = UpdateDialogDataResult.DialogUpdated;
 			}
 			// Download data to object.
 			else
@@ -111,7 +111,7 @@ namespace Brivelin.PlugIns.Graphics2D
 				filled2DProperties.Height = sizeHeight.Value;
 				filled2DProperties.Angle = sizeAngle.Value;
 
-				result = UpdateDialogDataResult.Updated;
+				result = UpdateDialogDataResult.DataValidated;
 			}
 
 			updatingDialogData = false;
@@ -154,7 +154,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// An invisible fill style still gets a brush built for the client rectangle, so the
 			// preview area is painted too.
-			if (fillProps.FillProperties.FillStyle != FillStyle.Invisible)
+			if (fillProps.FillProperties.FillStyle != FillStyle.Empty)
 				brush = fillProps.FillProperties.CreateBrush();
 			else
 				brush = fillProps.FillProperties.CreateBrush(Rectangle.Ceiling(clientRect));
@@ -165,12 +165,12 @@ namespace Brivelin.PlugIns.Graphics2D
 				{
 					switch (filled2DProperties.Filled2DType)
 					{
-						case Filled2DType.Rectangle:
+						case Filled2DType.Rect:
 							// The fill is inset 11 pixels and the outline 10 pixels, so the
 							// outline sits just outside the filled area.
 							graphics.FillRectangle(brush, clientRect.Left + 11, clientRect.Top + 11, clientRect.Width - 22, clientRect.Height - 22);
 							break;
-						case Filled2DType.Triangle:
+						case Filled2DType.Poly:
 						{
 							// Create a stepped shape which reaches from left to right but is not close to the border.
 							int vcx = (int)clientRect.Left;
@@ -205,7 +205,7 @@ namespace Brivelin.PlugIns.Graphics2D
 							// The pie starts at 45 degrees and sweeps 145 degrees clockwise.
 							graphics.FillPie(brush, clientRect.Left + 11, clientRect.Top + 11, clientRect.Width - 22, clientRect.Height - 22, 45, 145);
 							break;
-						case Filled2DType.Undefined:
+						case Filled2DType.None:
 							break;
 					}
 				}
@@ -219,7 +219,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			Pen pen = null;
 			// DIN line styles need a custom dash pattern built from the style table, scaled with a
 			// size ratio of 10 and the line width.
-			if (lineProps.LineProperties.LineStyle == LineStyle.DIN)
+			if (lineProps.LineProperties.LineStyle == LineStyle.DIN_128_21)
 			{
 				GDILineStyle gDILineStyle = DrawUtil.LineStyleTable.GetGDILineStyle(lineProps.LineProperties.PenStyle);
 				if (gDILineStyle != null)
@@ -248,10 +248,10 @@ namespace Brivelin.PlugIns.Graphics2D
 			{
 				switch (filled2DProperties.Filled2DType)
 				{
-					case Filled2DType.Rectangle:
+					case Filled2DType.Rect:
 						graphics.DrawRectangle(pen, clientRect.Left + 10, clientRect.Top + 10, clientRect.Width - 20, clientRect.Height - 20);
 						break;
-					case Filled2DType.Triangle:
+					case Filled2DType.Poly:
 					{
 						int vcx = (int)clientRect.Left;
 						int vcy = (int)clientRect.Top;
@@ -282,7 +282,7 @@ namespace Brivelin.PlugIns.Graphics2D
 					case Filled2DType.Arc:
 						graphics.DrawPie(pen, clientRect.Left + 10, clientRect.Top + 10, clientRect.Width - 20, clientRect.Height - 20, 45, 145);
 						break;
-					case Filled2DType.Undefined:
+					case Filled2DType.None:
 						break;
 				}
 			}

@@ -214,7 +214,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			idOfSubTool = tool.SubOrHowTools.Add(toolSub);
 
 			// Kreis-Properties registrieren
-			Filled2DProperties fp = new Filled2DProperties(typeof(BaseCircle), 0, Filled2DType.FILLED_CIRCLE);
+			Filled2DProperties fp = new Filled2DProperties(typeof(BaseCircle), 0, Filled2DType.Circle);
 			plugInHost.RegisterBasePropertiesObject(fp);
 
 			// Tool 3
@@ -251,7 +251,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			int idOfSubSubTool = tool.SubOrHowTools.Add(toolSub);
 
 			// Rechteck-Properties registrieren
-			Filled2DProperties fp2 = new Filled2DProperties(typeof(BaseRect), 0, Filled2DType.FILLED_RECT);
+			Filled2DProperties fp2 = new Filled2DProperties(typeof(BaseRect), 0, Filled2DType.Rect);
 			plugInHost.RegisterBasePropertiesObject(fp2);
 
 			// Tool 4
@@ -292,7 +292,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			idOfSubTool = tool.SubOrHowTools.Add(toolSub);
 
 			// Ellipsen-Properties registrieren
-			Filled2DProperties fp5 = new Filled2DProperties(typeof(BaseEllipse), 0, Filled2DType.FILLED_ELLIPSE);
+			Filled2DProperties fp5 = new Filled2DProperties(typeof(BaseEllipse), 0, Filled2DType.Ellipse);
 			plugInHost.RegisterBasePropertiesObject(fp5);
 
 			// Tool 5
@@ -335,7 +335,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			idOfSubTool = tool.SubOrHowTools.Add(toolSub);
 
 			// Bogen-Properties registrieren
-			Filled2DProperties fp6 = new Filled2DProperties(typeof(BaseArc), 0, Filled2DType.FILLED_ARC);
+			Filled2DProperties fp6 = new Filled2DProperties(typeof(BaseArc), 0, Filled2DType.Arc);
 			plugInHost.RegisterBasePropertiesObject(fp6);
 
 			// Tool 6
@@ -367,7 +367,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			idOfSubTool = tool.SubOrHowTools.Add(toolSub);
 
 			// Polygon-Properties registrieren
-			Filled2DProperties fp7 = new Filled2DProperties(typeof(BasePoly), 0, Filled2DType.FILLED_POLY);
+			Filled2DProperties fp7 = new Filled2DProperties(typeof(BasePoly), 0, Filled2DType.Poly);
 			plugInHost.RegisterBasePropertiesObject(fp7);
 
 			// Tool 7
@@ -399,7 +399,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			tool.SubOrHowTools.Add(toolSub);
 
 			// Bild-Properties registrieren
-			Image2DProperties imgp = new Image2DProperties(typeof(BaseImage), 0, Filled2DType.FILLED_RECT);
+			Image2DProperties imgp = new Image2DProperties(typeof(BaseImage), 0, Filled2DType.Rect);
 			plugInHost.RegisterBasePropertiesObject(imgp);
 
 			// Tool 8
@@ -627,7 +627,7 @@ namespace Brivelin.PlugIns.Graphics2D
 					new ToolLineSeperate(iv.Document,
 								 iv.ActiveFoil,
 								 OBERFLAECHE,
-								 null, Tool.ExclusiveMode.None);
+								 null, Tool.ExclusiveMode.Exclusive);
 				whlpr.statusText = OBERFLAECHE;
 
 				// ... und Tool dem Stack hinzufügen
@@ -709,7 +709,7 @@ namespace Brivelin.PlugIns.Graphics2D
 								new LineTool(iv.Document,
 											 iv.ActiveFoil,
 											 ResourceHelper.GetString("Linie"),
-											 null, Tool.ExclusiveMode.None);
+											 null, Tool.ExclusiveMode.Exclusive);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -738,8 +738,8 @@ namespace Brivelin.PlugIns.Graphics2D
 							new CircleTool(iv.Document,
 										   iv.ActiveFoil,
 										   ResourceHelper.GetString("Circle"),
-										   null, Tool.ExclusiveMode.None, 2,
-										   ToolCircle.CircleType.CenterRadius, false);
+										   null, Tool.ExclusiveMode.Exclusive, 2,
+										   ToolCircle.CircleType.TwoPointsRadius, false);
 
 						iv.Document.ToolStack.Push(whlpr, true);
 					}
@@ -768,8 +768,8 @@ namespace Brivelin.PlugIns.Graphics2D
 							new CircleTool(iv.Document,
 										   iv.ActiveFoil,
 										   ResourceHelper.GetString("Circle"),
-										   null, Tool.ExclusiveMode.None, 2,
-										   ToolCircle.CircleType.CenterDiameter, false);
+										   null, Tool.ExclusiveMode.Exclusive, 2,
+										   ToolCircle.CircleType.TwoPointsDiameter, false);
 						iv.Document.ToolStack.Push(whlpr, true);
 					}
 				}
@@ -798,8 +798,8 @@ namespace Brivelin.PlugIns.Graphics2D
 							Tool whlpr =
 								new CircleTool(iv.Document, iv.ActiveFoil,
 											   ResourceHelper.GetString("Circle"),
-											   null, Tool.ExclusiveMode.None, 3,
-											   ToolCircle.CircleType.Diameter, false);
+											   null, Tool.ExclusiveMode.Exclusive, 3,
+											   ToolCircle.CircleType.ThreePoints, false);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -830,8 +830,8 @@ namespace Brivelin.PlugIns.Graphics2D
 								new ArcTool(iv.Document,
 											iv.ActiveFoil,
 											ResourceHelper.GetString("Arc"),
-											null, Tool.ExclusiveMode.None, 3,
-											ToolArc.ArcType.CenterRadius);
+											null, Tool.ExclusiveMode.Exclusive, 3,
+											ToolArc.ArcType.ThreePointsRadius);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -862,7 +862,7 @@ namespace Brivelin.PlugIns.Graphics2D
 								new ArcTool(iv.Document,
 											iv.ActiveFoil,
 											ResourceHelper.GetString("Arc"),
-											null, Tool.ExclusiveMode.None, 3,
+											null, Tool.ExclusiveMode.Exclusive, 3,
 											ToolArc.ArcType.ThreePoints);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
@@ -894,8 +894,8 @@ namespace Brivelin.PlugIns.Graphics2D
 								new ArcTool(iv.Document,
 											iv.ActiveFoil,
 											ResourceHelper.GetString("Arc"),
-											null, Tool.ExclusiveMode.None, 3,
-											ToolArc.ArcType.Cubic);
+											null, Tool.ExclusiveMode.Exclusive, 3,
+											ToolArc.ArcType.ThreePointsDiameter);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -986,7 +986,7 @@ namespace Brivelin.PlugIns.Graphics2D
 							Tool whlpr =
 								new RectTool(iv.Document, iv.ActiveFoil,
 											 ResourceHelper.GetString("Rect"), 3,
-											 ToolRectangle.RectType.CenterWidthHeight);
+											 ToolRectangle.RectType.ThreePoints);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -1013,7 +1013,7 @@ namespace Brivelin.PlugIns.Graphics2D
 						Tool whlpr =
 							new RectTool(iv.Document, iv.ActiveFoil,
 										 ResourceHelper.GetString("Rect"), 2,
-										 ToolRectangle.RectType.Corners);
+										 ToolRectangle.RectType.TwoPoints);
 						iv.Document.ToolStack.Push(whlpr, true);
 					}
 				}
@@ -1041,8 +1041,8 @@ namespace Brivelin.PlugIns.Graphics2D
 							new EllipseTool(iv.Document,
 											iv.ActiveFoil,
 											ResourceHelper.GetString("EditEllipse"),
-											null, Tool.ExclusiveMode.None, 2,
-											ToolEllipse.EllipseType.CenterRadius, false);
+											null, Tool.ExclusiveMode.Exclusive, 2,
+											ToolEllipse.EllipseType.TwoPointsRadius, false);
 						iv.Document.ToolStack.Push(whlpr, true);
 					}
 				}
@@ -1072,8 +1072,8 @@ namespace Brivelin.PlugIns.Graphics2D
 								new EllipseTool(iv.Document,
 												iv.ActiveFoil,
 												ResourceHelper.GetString("EditEllipse"),
-												null, Tool.ExclusiveMode.None, 2,
-												ToolEllipse.EllipseType.CenterDiameter, false);
+												null, Tool.ExclusiveMode.Exclusive, 2,
+												ToolEllipse.EllipseType.TwoPointsDiameter, false);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -1104,8 +1104,8 @@ namespace Brivelin.PlugIns.Graphics2D
 								new EllipseTool(iv.Document,
 												iv.ActiveFoil,
 												ResourceHelper.GetString("EditEllipse"),
-												null, Tool.ExclusiveMode.None, 3,
-												ToolEllipse.EllipseType.Diameter, false);
+												null, Tool.ExclusiveMode.Exclusive, 3,
+												ToolEllipse.EllipseType.ThreePoints, false);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -1137,7 +1137,7 @@ namespace Brivelin.PlugIns.Graphics2D
 							// imageRect
 							whlpr = new ImageTool(iv.Document, iv.ActiveFoil,
 												  ResourceHelper.GetString("Rect"), 2,
-												  ToolRectangle.RectType.Corners);
+												  ToolRectangle.RectType.TwoPoints);
 							if (whlpr.GetFileName())
 							{
 								iv.Document.ToolStack.Push(whlpr, true);
@@ -1171,7 +1171,7 @@ namespace Brivelin.PlugIns.Graphics2D
 							whlpr = new ImageTool(iv.Document,
 												  iv.ActiveFoil,
 												  ResourceHelper.GetString("Rect"), 3,
-												  ToolRectangle.RectType.CenterWidthHeight);
+												  ToolRectangle.RectType.ThreePoints);
 							if (whlpr.GetFileName())
 							{
 								iv.Document.ToolStack.Push(whlpr, true);
@@ -1204,7 +1204,7 @@ namespace Brivelin.PlugIns.Graphics2D
 								new InsulationLineTool(iv.Document,
 												iv.ActiveFoil,
 												ResourceHelper.GetString("Insulation"),
-												null, Tool.ExclusiveMode.None);
+												null, Tool.ExclusiveMode.Exclusive);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -1234,7 +1234,7 @@ namespace Brivelin.PlugIns.Graphics2D
 								new InsulationRectTool(iv.Document,
 												iv.ActiveFoil,
 												ResourceHelper.GetString("Insulation"), 3,
-												ToolRectangle.RectType.CenterWidthHeight);
+												ToolRectangle.RectType.ThreePoints);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}

@@ -61,7 +61,7 @@ namespace Brivelin.PlugIns.Graphics2D
             // by those writes come back here and are ignored instead of re-entering.
             if (updatingDialogData)
             {
-                return UpdateDialogDataResult.Ignored;
+                return UpdateDialogDataResult.NoOperation;
             }
 
             // Data must be Image2DProperties; a plain Filled2DProperties, which the preview paint
@@ -69,7 +69,7 @@ namespace Brivelin.PlugIns.Graphics2D
             Image2DProperties imgProps = this.Data as Image2DProperties;
             if (imgProps == null)
             {
-                return UpdateDialogDataResult.Error;
+                return UpdateDialogDataResult.DataTypeInvalid;
             }
 
             updatingDialogData = true;
@@ -88,7 +88,7 @@ namespace Brivelin.PlugIns.Graphics2D
                 // height is the driving dimension.
                 this.KeepHeightOrientRadioButton.Checked = !imgProps.KeepWidth;
 
-                result = UpdateDialogDataResult.Updated;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -98,7 +98,7 @@ namespace Brivelin.PlugIns.Graphics2D
                 imgProps.KeepAspectRatio = this.KeepAspectRatioCheckBox.Checked;
                 imgProps.KeepWidth = this.KeepWidthOrientRadioButton.Checked;
 
-                result = UpdateDialogDataResult.Modified;
+                result = UpdateDialogDataResult.DataValidated;
             }
 
             // Runs in both directions, so the dependent dimension is recomputed from the stored
@@ -193,13 +193,13 @@ namespace Brivelin.PlugIns.Graphics2D
                     {
                         switch (props.Filled2DType)
                         {
-                            case Filled2DType.Rectangle:
+                            case Filled2DType.Rect:
                                 // The fill sits 11 pixels in while the outline sits 10 pixels in,
                                 // so the fill stays inside the pen stroke; on a 100 by 80 area the
                                 // fill is 78 by 58 and the outline 80 by 60.
                                 g.FillRectangle(brush, r.Left + 11, r.Top + 11, r.Width - 22, r.Height - 22);
                                 break;
-                            case Filled2DType.Arrow:
+                            case Filled2DType.Poly:
                                 int x = (int)r.Left;
                                 int y = (int)r.Top;
                                 int h = (int)r.Height;
@@ -234,7 +234,7 @@ namespace Brivelin.PlugIns.Graphics2D
                             case Filled2DType.Ellipse:
                                 g.FillEllipse(brush, r.Left + 11, r.Top + 11, r.Width - 22, r.Height - 22);
                                 break;
-                            case Filled2DType.Sector:
+                            case Filled2DType.Arc:
                                 // Sector preview: a pie starting at 45 degrees and sweeping 145
                                 // degrees, clockwise in screen coordinates.
                                 g.FillPie(brush, r.Left + 11, r.Top + 11, r.Width - 22, r.Height - 22, 45, 145);
@@ -246,7 +246,7 @@ namespace Brivelin.PlugIns.Graphics2D
                 System.Drawing.Pen pen;
                 // User-defined styles build a custom dashed pen from the style table; a style
                 // missing from the table leaves the outline undrawn.
-                if (LinePreview.LineProperties.LineStyle == LineStyle.UserDefined)
+                if (LinePreview.LineProperties.LineStyle == LineStyle.DIN_128_21)
                 {
                     Brivelin.CyGUI.Drawing.GDILineStyle gdiLineStyle = CyGUI.Drawing.DrawUtil.LineStyleTable.GetGDILineStyle(LinePreview.LineProperties.PenStyle);
                     if (gdiLineStyle == null)
@@ -278,10 +278,10 @@ namespace Brivelin.PlugIns.Graphics2D
                 {
                     switch (props.Filled2DType)
                     {
-                        case Filled2DType.Rectangle:
+                        case Filled2DType.Rect:
                             g.DrawRectangle(pen, r.Left + 10, r.Top + 10, r.Width - 20, r.Height - 20);
                             break;
-                        case Filled2DType.Arrow:
+                        case Filled2DType.Poly:
                             int x = (int)r.Left;
                             int y = (int)r.Top;
                             int h = (int)r.Height;
@@ -311,7 +311,7 @@ namespace Brivelin.PlugIns.Graphics2D
                         case Filled2DType.Ellipse:
                             g.DrawEllipse(pen, r.Left + 10, r.Top + 10, r.Width - 20, r.Height - 20);
                             break;
-                        case Filled2DType.Sector:
+                        case Filled2DType.Arc:
                             g.DrawPie(pen, r.Left + 10, r.Top + 10, r.Width - 20, r.Height - 20, 45, 145);
                             break;
                     }

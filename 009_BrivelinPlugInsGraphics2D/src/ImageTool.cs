@@ -25,7 +25,7 @@ namespace Brivelin.PlugIns.Graphics2D
             ImageProps = (Image2DProperties)Brivelin.CyCore.Application.BaseProps.FindBaseProperties(typeof(BaseImage), 0);
             if (ImageProps == null)
             {
-                ImageProps = new Image2DProperties(typeof(BaseImage), 0, Filled2DType.Rectangle);
+                ImageProps = new Image2DProperties(typeof(BaseImage), 0, Filled2DType.Rect);
             }
             if (cursor == null)
             {
@@ -39,7 +39,7 @@ namespace Brivelin.PlugIns.Graphics2D
         /// </summary>
         public bool GetFileName()
         {
-            CyOpenFileDialog dialog = new CyOpenFileDialog(CyFileType.Bitmap);
+            CyOpenFileDialog dialog = new CyOpenFileDialog(CyFileType.Image);
 
             if (dialog.ShowDialog() == System.Windows.Forms.DialogResult.OK)
             {
@@ -78,7 +78,7 @@ namespace Brivelin.PlugIns.Graphics2D
             double distance2 = p1.GetDistanceTo(p4);
             // A rectangle with either side near zero is rejected and no image object is created;
             // the message is shown only when the caller asks for it.
-            if (distance1.NearZero() || distance2.NearZero())
+            if (Util.NearZero(distance1) || Util.NearZero(distance2))
             {
                 if (showUserMessage)
                 {

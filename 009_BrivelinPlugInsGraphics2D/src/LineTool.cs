@@ -46,7 +46,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 		protected virtual void CreateLineAndInsert()
 		{
-			this.UpdateAllViews();
+			this.UpdateAllViews(ViewUpdateReason.ClearCursor);
 
 			bool viewSpecific = false;
 			ViewMan2D vm2 = startViewMap.ViewMan as ViewMan2D;

@@ -49,13 +49,13 @@ namespace Brivelin.PlugIns.Graphics2D
         {
             if(updatingDialogData)
             {
-                return UpdateDialogDataResult.Ignored;
+                return UpdateDialogDataResult.NoOperation;
             }
 
             Point2DProperties props = this.Data as Point2DProperties;
             if (props == null)
             {
-                return UpdateDialogDataResult.Error;
+                return UpdateDialogDataResult.DataTypeInvalid;
             }
             updatingDialogData = true;
             UpdateDialogDataResult result;
@@ -64,13 +64,13 @@ namespace Brivelin.PlugIns.Graphics2D
             {
                 this.PropColorSelector.Color = props.MarkerProps.MarkerColor;
 
-                result = UpdateDialogDataResult.Updated;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
                 props.MarkerProps.MarkerColor = this.PropColorSelector.Color;
 
-                result = UpdateDialogDataResult.Modified;
+                result = UpdateDialogDataResult.DataValidated;
             }
             updatingDialogData = false;
 
@@ -81,7 +81,7 @@ namespace Brivelin.PlugIns.Graphics2D
         /// </summary>
         private void OnColorSelectorChanged(object sender, EventArgs e)
         {
-            OnDialogPageChanged(sender, new CyDialogChangeEventArgs(DialogChangeReason.Unspecified, e));
+            OnDialogPageChanged(sender, new CyDialogChangeEventArgs(DialogChangeReason.Unknown, e));
         }
 
         #region Windows Form Designer generated code

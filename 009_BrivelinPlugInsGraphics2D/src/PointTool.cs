@@ -18,7 +18,7 @@ namespace Brivelin.PlugIns.Graphics2D
         private readonly Point2DProperties ptProps;
 
         public PointTool(Document doc, BFoil foil, string undoText) :
-            base(doc, foil, undoText, null, ExclusiveMode.Off)
+            base(doc, foil, undoText, null, ExclusiveMode.Exclusive)
         {
             restrictToWorkingPlane = false;
             // The point properties registered for BasePoint are shared when present, so colour
@@ -57,7 +57,7 @@ namespace Brivelin.PlugIns.Graphics2D
         }
         private void PlacePoint()
         {
-            UpdateAllViews(ViewUpdateReason.ToolUpdate);
+            UpdateAllViews(ViewUpdateReason.ClearCursor);
 
             bool viewSpecific = false;
             ViewMan2D man2D = startViewMap.ViewMan as ViewMan2D;

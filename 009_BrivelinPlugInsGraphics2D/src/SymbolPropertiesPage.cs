@@ -55,11 +55,11 @@ namespace Brivelin.PlugIns.Graphics2D
 			// Re-entry guard: setting editor values and radio buttons below raises change events
 			// that would call back into this method while the data is half copied.
 			if (updatingDialogData) 
-				return UpdateDialogDataResult.None;
+				return UpdateDialogDataResult.NoOperation;
 
             Brivelin.CyCore.Graphics2D.SymbolProperties data = Data as Brivelin.CyCore.Graphics2D.SymbolProperties;
 			if (data == null) 
-				return UpdateDialogDataResult.DataDefective;
+				return UpdateDialogDataResult.DataTypeInvalid;
 
 			// Must be reset before every return below, otherwise the page ignores all later
 			// updates and change events.
@@ -81,7 +81,7 @@ namespace Brivelin.PlugIns.Graphics2D
                 // exclusive are muted while updatingDialogData is true.
                 radioButtonHoldHeight.Checked = !data.KeepWidth;
 
-                result = UpdateDialogDataResult.LocalDataChanged;
+                result = UpdateDialogDataResult.DialogUpdated;
 			}
 			else
 			{
@@ -93,7 +93,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
                 data.KeepWidth = this.radioButtonHoldWidth.Checked;
                 
-                result = UpdateDialogDataResult.DataChanged;
+                result = UpdateDialogDataResult.DataValidated;
 			}
 
 			// Runs after either direction, so the editors always show the corrected pair, e.g.

@@ -229,14 +229,14 @@ namespace A
                 {
                     MarkerProperties aMarkerProp = new MarkerProperties();
                     aMarkerProp.MarkerColor = GetColor(aLine);
-                    V2DObject aV2DPoint = new V2DPoint(new Vector2(aDPoint1.X, aDPoint1.Y), aMarkerProp);
+                    V2DObject aV2DPoint = new V2DPoint(new Vector2(aDPoint1.X, aDPoint1.Y), aMarkerProp, V2DObject.defaultBehaviorFlags);
                     int nIndex = this.DV2DObjList.Add(aV2DPoint);
                 }
                 else
                 {
                     LineProperties aLineProp = new LineProperties();
                     aLineProp.LineColor = GetColor(aLine);
-                    V2DObject aV2DLine = new V2DLine(aLine2, aLineProp);
+                    V2DObject aV2DLine = new V2DLine(aLine2, aLineProp, V2DObject.defaultBehaviorFlags);
                     int nIndex = this.DV2DObjList.Add(aV2DLine);
                 }
             }
@@ -273,7 +273,7 @@ namespace A
                 if (aP2.IsValid == false) return;
                 aP2.Closed = true;
 
-                V2DObject aV2DPoly = new V2DPolygon(aP2, FillProperties.Empty, aLineProp);
+                V2DObject aV2DPoly = new V2DPolygon(aP2, FillProperties.Empty, aLineProp, V2DObject.defaultBehaviorFlags);
                 nIndex = this.DV2DObjList.Add(aV2DPoly);
             }
             catch (Exception e)
@@ -326,7 +326,7 @@ namespace A
                 {
                     if (aP2.PointCount > 1)
                     {
-                        V2DObject aV2DPolygon = new V2DPolygon(aP2, FillProperties.Empty, aLineProp);
+                        V2DObject aV2DPolygon = new V2DPolygon(aP2, FillProperties.Empty, aLineProp, V2DObject.defaultBehaviorFlags);
                         int nIndex = this.DV2DObjList.Add(aV2DPolygon);
                     }
                 }
@@ -379,7 +379,7 @@ namespace A
 
                 if (aP2.IsValid == false) return;
 
-                V2DObject aV2DPoly = new V2DPolygon(aP2, FillProperties.Empty, aLineProp);
+                V2DObject aV2DPoly = new V2DPolygon(aP2, FillProperties.Empty, aLineProp, V2DObject.defaultBehaviorFlags);
                 int nIndex2 = this.DV2DObjList.Add(aV2DPoly);
             }
             catch (Exception e)
@@ -418,7 +418,7 @@ namespace A
 
                         int nIndex = aP3.Points.Add(new Vector3(aPt2.X, aPt2.Y, aPt2.Z));
                     }
-                    V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp);
+                    V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp, V2DObject.defaultBehaviorFlags);
                     int nIndex2 = this.DV2DObjList.Add(aV2DArc);
                 }
                 #endregion
@@ -456,7 +456,7 @@ namespace A
 
                         aP3.Points.Add(new Vector3(aPt2.X, aPt2.Y, aPt2.Z));   
                     }
-                    V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp);
+                    V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp, V2DObject.defaultBehaviorFlags);
                     this.DV2DObjList.Add(aV2DArc);
                 }
                 #endregion
@@ -493,7 +493,7 @@ namespace A
 
                         int nIndex = aP3.Points.Add(new Vector3(aPt2.X, aPt2.Y, aPt2.Z));   
                     }
-                    V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp);
+                    V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp, V2DObject.defaultBehaviorFlags);
                     int nIndex2 = this.DV2DObjList.Add(aV2DArc);
                 }
                 #endregion
@@ -533,7 +533,7 @@ namespace A
 
                 if (aP3 == null) return;
 
-                V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp);
+                V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp, V2DObject.defaultBehaviorFlags);
                 int nIndex2 = this.DV2DObjList.Add(aV2DArc);
             }
             catch (Exception e)
@@ -590,7 +590,7 @@ namespace A
                 vAdjustVec *= (fFontHeight - 1) * dHei * 0.5;
 
                 V2DText aText2 = new V2DText(new Vector2(m_ViewMan.WCtoViewManC(new Vector3(aPt.X, aPt.Y, aPt.Z))) - vAdjustVec,
-                    aText.Text, aFont, dHei, dWid, true, dAng, aColor, 1, HAlignment.LEFT, VAlignment.BOTTOM, V2DObjectBehaviorFlags.Selectable, 10);
+                    aText.Text, aFont, dHei, dWid, true, dAng, aColor, 1, HAlignment.Left, VAlignment.Bottom, V2DObjectBehaviorFlags.Selectable, 10);
                 aText2.Visible = true;
                 int nIndex = this.DV2DObjList.Add(aText2);
             }
@@ -676,7 +676,7 @@ namespace A
                 Font aFont = new Font(aText.FontName, 1f, aText.TextStyle);
                 float fFontHeight = aFont.GetHeight();
 
-                V2DText aText2 = new V2DText(vTextLoc, aText.Text, aFont, dHeight, dWdith, true, dAng, aColor, 1, HAlignment.LEFT, VAlignment.MIDDLE, V2DObjectBehaviorFlags.Selectable, 10);
+                V2DText aText2 = new V2DText(vTextLoc, aText.Text, aFont, dHeight, dWdith, true, dAng, aColor, 1, HAlignment.Left, VAlignment.Center, V2DObjectBehaviorFlags.Selectable, 10);
                 aText2.Visible = true;
                 this.DV2DObjList.Add(aText2);
             }
@@ -710,7 +710,7 @@ namespace A
                     int nIndex = aL2.Add(new Line2(aPoint1.X, aPoint1.Y, aPoint2.X,
                                           aPoint2.Y));
                 }
-                V2DMultiLines aV2DMLines = new V2DMultiLines(aL2, aLineProp);
+                V2DMultiLines aV2DMLines = new V2DMultiLines(aL2, aLineProp, V2DObject.defaultBehaviorFlags);
                 this.DV2DObjList.Add(aV2DMLines);
             }
             catch (Exception e)
@@ -746,9 +746,9 @@ namespace A
 
                 aLineProp.FillProperties = new FillProperties();
                 aLineProp.FillProperties.Image = aImageEnt.Picture;
-                aLineProp.FillProperties.FillStyle = FillStyle.TEXTURE;
+                aLineProp.FillProperties.FillStyle = FillStyle.Texture;
 
-                V2DImage aImageObj = new V2DImage(new Poly2(aP3), aLineProp.FillProperties, LineProperties.Empty);
+                V2DImage aImageObj = new V2DImage(new Poly2(aP3), aLineProp.FillProperties, LineProperties.Empty, V2DObject.defaultBehaviorFlags);
                 int nIndex2 = this.DV2DObjList.Add(aImageObj);
             }
             catch (Exception e)

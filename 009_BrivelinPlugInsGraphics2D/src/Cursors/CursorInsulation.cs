@@ -86,7 +86,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
 
                             switch (rt)
                             {
-                                case ToolRectangle.RectType.rect:
+                                case ToolRectangle.RectType.TwoPoints:
                                     // With one point entered, the preview runs from the start
                                     // point to the live pointer.
                                     if (tr.Count == 1)
@@ -147,7 +147,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
                                         int index = theLines3D.Add(new Line3(theLine));
                                     }
                                 }
-                                using (ILine3Enumerator enumer = theLines3D.GetEnumerator())
+                                using (var enumer = theLines3D.GetEnumerator())
                                 {
                                     while (enumer.MoveNext())
                                     {
@@ -181,7 +181,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             {
                 // Drawing errors are logged and swallowed, so a failing preview never breaks the
                 // paint cycle.
-                Logging.Log(this, ex.StackTrace, LoggingType.Logistic);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }
 
         }

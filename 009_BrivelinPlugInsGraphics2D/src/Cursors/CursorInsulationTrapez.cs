@@ -1,5 +1,6 @@
 using System;
 using Brivelin.CyCore.Cursors;
+using Brivelin.CyCore.Tools;
 using Brivelin.PlugIns.Graphics2D.Tools;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyGUI.Drawing;
@@ -32,7 +33,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             {
                 // Returns the tool's own properties, not a clone, so the height set during preview
                 // is written straight into the tool.
-                return (tool as ToolInsulationTrapez).a_;
+                return (tool as ToolInsulationTrapez).TrapezProperties;
             }
         }
 
@@ -220,7 +221,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.Logistic);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }
         }
     }

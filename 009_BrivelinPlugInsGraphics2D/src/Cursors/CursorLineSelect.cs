@@ -74,7 +74,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             catch (Exception e)
             {
 
-                Logging.Log(this, e.StackTrace, LoggingType.Logistic);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
         }
 
@@ -94,7 +94,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             }
             catch (System.Exception e)
             {
-                Logging.Log(this, "drawPlaneSelectedObjects: Fehler", e, LoggingType.Logistic);
+                Logging.Log(this, "drawPlaneSelectedObjects: Fehler", e, LoggingType.Error);
             }            
         }
 
@@ -118,7 +118,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.Logistic);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
         }
 
@@ -142,7 +142,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.Logistic);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
         }
 
@@ -165,7 +165,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.Logistic);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
         }
 
@@ -203,7 +203,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             }
             catch (Exception e)
             {
-                Logging.Log(this, "drawBoxFromBaseLine", e, LoggingType.Logistic);
+                Logging.Log(this, "drawBoxFromBaseLine", e, LoggingType.Error);
             }
         }
 

@@ -50,7 +50,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
             Tool.Result result = base.TransferPoint(point);
 
             // The step only advances for points the base tool accepted.
-            if (result != Tool.Result.Ok)
+            if (result != Tool.Result.GoOn)
                 return result;
 
             switch (this.step)
@@ -79,7 +79,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
 
                         Points.Clear();
                         step = 0;
-                        result = Tool.Result.Finished;
+                        result = Tool.Result.Done;
                     break;
             }
 
@@ -90,7 +90,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
         {
 
             // Extra view update before inserting the object.
-            this.UpdateAllViews(ViewUpdateReason.Extra);
+            this.UpdateAllViews(ViewUpdateReason.ClearCursor);
 
             bool pvs = false;
             ViewMan2D vm2 = this.startViewMap.ViewMan as ViewMan2D;

@@ -849,6 +849,10 @@ sealed class Enumerator : ILine2Enumerator, IEnumerator
     _count = _data.Count;
     _index = -1;
   }
+
+  public void Dispose()
+  {
+  }
 }
 
 ///<summary>A class that exposes a ReadOnly collection. Does not implement all methods.</summary>

@@ -1,0 +1,17 @@
+// stand-in: the hidden-string table; decodes nothing.
+namespace A
+{
+    /// <summary>
+    /// stand-in: the hidden-string table; decodes nothing.
+    /// </summary>
+    internal static class UN
+    {
+        /// <summary>
+        /// Returns the id as text ("#1").
+        /// </summary>
+        internal static string L(int id)
+        {
+            return "#" + id;
+        }
+    }
+}
