@@ -105,7 +105,7 @@ namespace Brivelin.PlugIns.Diagnostics
 
             ToolsData tool = new ToolsData(ResourceHelper.GetGuid(Strings.G2));
             tool.ToolName = ResourceHelper.GetString(Strings.ToolName);
-            tool.ToolType = ToolsData.TypeOfTool.Tool;
+            tool.ToolType = ToolsData.TypeOfTool.PushButton;
             tool.ToolImageIndex = mDocTestImageIndex;
             tool.ToolTipText = tool.ToolName;
             tool.SubOrHowTools = new ToolsDataList();
@@ -113,7 +113,7 @@ namespace Brivelin.PlugIns.Diagnostics
             int docBrowserIndex = categoryTools.CategoryTools.Add(tool);
 
             ToolsData tool2 = new ToolsData(ResourceHelper.GetGuid(Strings.G3));
-            tool2.ToolType = ToolsData.TypeOfTool.Tool;
+            tool2.ToolType = ToolsData.TypeOfTool.PushButton;
             tool2.ToolName = ResourceHelper.GetString(Strings.ToolName);
             tool2.ToolTipText = tool2.ToolName;
             tool2.ToolImageIndex = mDocTestImageIndex;            
@@ -122,7 +122,7 @@ namespace Brivelin.PlugIns.Diagnostics
 
             ToolsData tool3 = new ToolsData(ResourceHelper.GetGuid(Strings.G4));
             tool3.ToolName = ResourceHelper.GetString(Strings.ToolName3);
-            tool3.ToolType = ToolsData.TypeOfTool.Tool;
+            tool3.ToolType = ToolsData.TypeOfTool.PushButton;
             tool3.ToolImageIndex = mTestImageIndex;
             tool3.ToolTipText = tool3.ToolName;
             tool3.SubOrHowTools = new ToolsDataList();
@@ -130,7 +130,7 @@ namespace Brivelin.PlugIns.Diagnostics
 
             ToolsData tool4 = new ToolsData(ResourceHelper.GetGuid(Strings.G5));
             tool4.ToolName = ResourceHelper.GetString(Strings.ToolName3);
-            tool4.ToolType = ToolsData.TypeOfTool.Tool;
+            tool4.ToolType = ToolsData.TypeOfTool.PushButton;
             tool4.ToolImageIndex = mTestImageIndex;
             tool4.ToolTipText = tool4.ToolName;
             tool4.ToolClickHandler += new ToolClickEventHandler (Tool4_Click);
@@ -138,7 +138,7 @@ namespace Brivelin.PlugIns.Diagnostics
 
             ToolsData tool5 = new ToolsData(ResourceHelper.GetGuid(Strings.G6));
             tool5.ToolName = ResourceHelper.GetString(Strings.ToolName5);
-            tool5.ToolType = ToolsData.TypeOfTool.Tool;
+            tool5.ToolType = ToolsData.TypeOfTool.PushButton;
             tool5.ToolImageIndex = mLogfileImageIndex;
             tool5.ToolTipText = tool5.ToolName;
             tool5.SubOrHowTools = new ToolsDataList();
@@ -146,7 +146,7 @@ namespace Brivelin.PlugIns.Diagnostics
 
             ToolsData tool6 = new ToolsData(ResourceHelper.GetGuid(Strings.G7));
             tool6.ToolName = ResourceHelper.GetString(Strings.ToolName5);
-            tool6.ToolType = ToolsData.TypeOfTool.Tool;
+            tool6.ToolType = ToolsData.TypeOfTool.PushButton;
             tool6.ToolImageIndex = mLogfileImageIndex;
             tool6.ToolTipText = tool6.ToolName;
             tool6.ToolClickHandler += new ToolClickEventHandler (Tool6_Click);
@@ -157,7 +157,7 @@ namespace Brivelin.PlugIns.Diagnostics
 
             ToolsData crypto = new ToolsData(new Guid(Strings.G8));
             crypto.ToolName = ResourceHelper.GetString(Strings.ToolName7);
-            crypto.ToolType = ToolsData.TypeOfTool.Tool;
+            crypto.ToolType = ToolsData.TypeOfTool.PushButton;
             crypto.ToolImageIndex = mCryptoImageIndex;
             crypto.ToolTipText = crypto.ToolName;
             crypto.SubOrHowTools = new ToolsDataList();
@@ -165,7 +165,7 @@ namespace Brivelin.PlugIns.Diagnostics
 
             ToolsData cryptoSub = new ToolsData(new Guid (Strings.G9));
             cryptoSub.ToolName = ResourceHelper.GetString(Strings.ToolName7);
-            cryptoSub.ToolType = ToolsData.TypeOfTool.Tool;
+            cryptoSub.ToolType = ToolsData.TypeOfTool.PushButton;
             cryptoSub.ToolImageIndex = mCryptoImageIndex;
             cryptoSub.ToolTipText = cryptoSub.ToolName;
             cryptoSub.ToolClickHandler += new ToolClickEventHandler (CryptoSub_Click);

@@ -126,7 +126,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			// Tool 1
 			ToolsData tool = new ToolsData(ResourceHelper.GetGuid("Points"));
 			tool.ToolName = ResourceHelper.GetString("Points");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetPoint;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -138,7 +138,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 1
 			ToolsData toolSub = new ToolsData(ResourceHelper.GetGuid("PointAddElement"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("PointAddElement");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetPencilPoint;
@@ -154,7 +154,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			// Tool 1
 			tool = new ToolsData(ResourceHelper.GetGuid("Lines"));
 			tool.ToolName = ResourceHelper.GetString("Lines");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetLine;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -163,7 +163,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("LineConnected"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("LineConnected");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetPencilLine;
@@ -179,7 +179,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			// Tool 2
 			tool = new ToolsData(ResourceHelper.GetGuid("Circle"));
 			tool.ToolName = ResourceHelper.GetString("Circle");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetCicle;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -188,7 +188,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 1
 			toolSub = new ToolsData(ResourceHelper.GetGuid("CircleCenterRadius"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("CircleCenterRadius");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetCircleCenterRadius;
@@ -197,7 +197,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 2
 			toolSub = new ToolsData(ResourceHelper.GetGuid("CircleCenterDiameter"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("CircleCenterDiameter");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetCircleCenterDiameter;
@@ -206,7 +206,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 3
 			toolSub = new ToolsData(ResourceHelper.GetGuid("CircleDiameter"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("CircleDiameter");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetCircleDiameter;
@@ -220,7 +220,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			// Tool 3
 			tool = new ToolsData(ResourceHelper.GetGuid("Rect"));
 			tool.ToolName = ResourceHelper.GetString("Rect");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetRect;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -229,7 +229,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("RectCenterWidthHeight"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("RectCenterWidthHeight");
 			toolSub.ToolTipText = toolSub.ToolName;
 			// The "RectCenterWidthHeight" entry uses the Radius icon and calls AddRectClick, which
@@ -241,7 +241,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("RectLowerLeftUpperRigth"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("RectLowerLeftUpperRigth");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetAngle;
@@ -257,7 +257,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			// Tool 4
 			tool = new ToolsData(ResourceHelper.GetGuid("Ellipse"));
 			tool.ToolName = ResourceHelper.GetString("Ellipse");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetSurface;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -266,7 +266,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 1
 			toolSub = new ToolsData(ResourceHelper.GetGuid("EllipseCenterRadius"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("EllipseCenterRadius");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetEllipseCenterRadius;
@@ -275,7 +275,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 2
 			toolSub = new ToolsData(ResourceHelper.GetGuid("EllipseCenterDiameter"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("EllipseCenterDiameter");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetEllipseCenterDiameter;
@@ -284,7 +284,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 3
 			toolSub = new ToolsData(ResourceHelper.GetGuid("EllipseDiameter"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("EllipseDiameter");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetEllipseDiameter;
@@ -298,7 +298,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			// Tool 5
 			tool = new ToolsData(ResourceHelper.GetGuid("Arc"));
 			tool.ToolName = ResourceHelper.GetString("Arc");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetArc;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -307,7 +307,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("ArcCenterRadiusAngle"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("ArcCenterRadiusAngle");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetArcCenterRadius;
@@ -316,7 +316,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("Arc3Points"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("Arc3Points");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetArc3Points;
@@ -325,7 +325,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("CubicArc"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("CubicArc");
 			toolSub.ToolTipText = toolSub.ToolName;
 			// Cubic arc uses the icon loaded from "ArcBezier.bmp", stored under
@@ -341,7 +341,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			// Tool 6
 			tool = new ToolsData(ResourceHelper.GetGuid("Polygon"));
 			tool.ToolName = ResourceHelper.GetString("Polygon");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetPolygon;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -350,7 +350,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("PolyLine"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("PolyLine");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetPolyLine;
@@ -359,7 +359,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("PolygonClosed"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("PolygonClosed");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetFilledPolygon;
@@ -373,7 +373,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			// Tool 7
 			tool = new ToolsData(ResourceHelper.GetGuid("Picture"));
 			tool.ToolName = ResourceHelper.GetString("Picture");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetImage;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -382,7 +382,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 1
 			toolSub = new ToolsData(ResourceHelper.GetGuid("ImageInsertRectClickedWindow"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("ImageInsertRectClickedWindow");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetImageRect;
@@ -391,7 +391,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 2
 			toolSub = new ToolsData(ResourceHelper.GetGuid("ImageInsertRectScreen"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("ImageInsertRectScreen");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetImageRectCorners;
@@ -405,7 +405,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			// Tool 8
 			tool = new ToolsData(new Guid("B7E5F480-6C48-4424-86A7-C3EC2DD5A2E1"));
 			tool.ToolName = ResourceHelper.GetString("Insulation");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexInsulationTape;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -416,7 +416,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 1
 			toolSub = new ToolsData(new Guid("AA09DBD0-D1B2-4afb-942D-7F80E02A75FC"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("InsulationTape");
 			toolSub.ToolTipText = toolSub.ToolName;
 			// The insulation tape entry reuses the plain line icon, and the insulation rect entry
@@ -427,7 +427,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 2
 			toolSub = new ToolsData(new Guid("ADC01DA0-36A1-454e-98DA-0334E31CB475"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("InsulationRect");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetAngle;
@@ -436,7 +436,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 3
 			toolSub = new ToolsData(new Guid("72DFB4A1-359F-423e-9674-BB6D2F3659E0"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("InsulationTrapezoidalLine");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexInsulationTrapez;
@@ -452,7 +452,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Tool 9
 			ToolsData toolp = new ToolsData(new Guid("95E197C7-73B2-4fb8-8D04-FA65C1EA6576"));
-			toolp.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolp.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolp.ToolName = ResourceHelper.GetString("WindArrow");
 			toolp.ToolTipText = toolp.ToolName;
 			toolp.ToolImageIndex = iMenuIndexSetLineSeperate;

@@ -51,6 +51,7 @@ namespace Infragistics.Win.UltraWinEditors
     {
         public void BeginInit() { }
         public void EndInit() { }
+        public ScrollBars Scrollbars { get { return ScrollBars; } set { ScrollBars = value; } }
         public event EventHandler ValueChanged;
         public object Value { get { return Text; } set { Text = Convert.ToString(value); } }
         protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); ValueChanged?.Invoke(this, e); }

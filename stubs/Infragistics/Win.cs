@@ -29,6 +29,7 @@ namespace Infragistics.Win
         public Color BorderColor { get; set; } = Color.Empty;
         public object Image { get; set; }
         public HAlign TextHAlign { get; set; }
+        public string TextHAlignAsString { get { return TextHAlign.ToString(); } set { TextHAlign = (HAlign)Enum.Parse(typeof(HAlign), value); } }
         public VAlign TextVAlign { get; set; }
         public HAlign ImageHAlign { get; set; }
         public VAlign ImageVAlign { get; set; }
