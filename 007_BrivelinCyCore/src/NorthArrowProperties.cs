@@ -35,7 +35,7 @@ namespace Brivelin.CyCore
         public NorthArrowProperties() : base(typeof(BNorthArrow), 0)
         {
             CyDialogDefaultsEventArgs eventArgs = new CyDialogDefaultsEventArgs();
-            eventArgs.ConfigCategory = GlobalConfig.Categories[GlobalConfig.GetCategoryName(CyConfigCategoryType.Session, this)];
+            eventArgs.ConfigCategory = GlobalConfig.Categories[GlobalConfig.GetCategoryName(CyConfigCategoryType.DefaultData, this)];
 
             ReadDefaults(eventArgs);
         }

@@ -1,0 +1,95 @@
+using System.Linq;
+using Brivelin.CyCore;
+using Brivelin.CyCore.Graphics2D;
+using Brivelin.CyCore.Tools;
+using Brivelin.CyMath;
+using Brivelin.PrilaZo.IO;
+using Xunit;
+using Application = Brivelin.CyCore.Application;
+
+namespace Brivelin.PlugIns.Graphics2D.Tests
+{
+    /// <summary>Starts the core with an MDI host, as the program does before its plug-ins draw. The message boxes the
+    /// core shows on the way (a missing data file warns with one) are closed as a user would.</summary>
+    public class CoreFixture
+    {
+        public readonly TestHost Host = new TestHost();
+        private readonly System.Windows.Forms.Timer boxCloser = new System.Windows.Forms.Timer { Interval = 100 };
+
+        public CoreFixture()
+        {
+            boxCloser.Tick += delegate
+            {
+                foreach (System.Windows.Forms.Form form in System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().ToList())
+                    if (form.Modal)
+                        form.DialogResult = System.Windows.Forms.DialogResult.No;
+            };
+            boxCloser.Start();
+            IOManager.Initialize();
+            Application.Initialize();
+            Application.RegisterCoreBaseObjectTypes();
+            Application.RegisterCoreBaseProperties();
+            Application.MDIParent = Host;
+            Host.Show();
+        }
+    }
+
+    [CollectionDefinition("core")]
+    public class CoreCollection : ICollectionFixture<CoreFixture>
+    {
+    }
+
+    [Collection("core")]
+    public class ToolTests
+    {
+        private static Document NewDocument()
+        {
+            Application.DocManager.NewDocument(false, null);
+            return (Document)Application.DocList[Application.DocList.Count - 1];
+        }
+
+        /// <summary>Pushes the tool and gives it the points as typed coordinates.</summary>
+        private static void Feed(Document doc, Tool tool, params Vector3[] points)
+        {
+            doc.ToolStack.Push(tool, true);
+            foreach (Vector3 p in points)
+            {
+                Tool top = doc.ToolStack.Peek();
+                top.CurrentTransferPoint = p;
+                top.TransferPoint();
+            }
+        }
+
+        private static T[] ObjectsOf<T>(Document doc)
+        {
+            return doc.DocumentGroup.BaseObjectList.Cast<BFoil>().SelectMany(f => f.BaseObjectList.Cast<object>()).OfType<T>().ToArray();
+        }
+
+        [Fact]
+        public void TheLineToolPutsALineBetweenItsTwoPoints()
+        {
+            Document doc = NewDocument();
+            Feed(doc, new LineTool(doc, doc.Views[0].ActiveFoil, "Line", null, Tool.ExclusiveMode.Exclusive),
+                new Vector3(1, 2, 0), new Vector3(4, 6, 0));
+
+            BaseLine line = Assert.Single(ObjectsOf<BaseLine>(doc));
+            Assert.Equal(1.0, line.StartPoint.x, 9);
+            Assert.Equal(2.0, line.StartPoint.y, 9);
+            Assert.Equal(4.0, line.EndPoint.x, 9);
+            Assert.Equal(6.0, line.EndPoint.y, 9);
+        }
+
+        [Fact]
+        public void TheCircleToolByCentreAndPointPutsACircle()
+        {
+            Document doc = NewDocument();
+            Feed(doc, new CircleTool(doc, doc.Views[0].ActiveFoil, "Circle", null, Tool.ExclusiveMode.Exclusive, 2, ToolCircle.CircleType.TwoPointsDiameter, false),
+                new Vector3(10, 20, 0), new Vector3(13, 24, 0));
+
+            BaseCircle circle = Assert.Single(ObjectsOf<BaseCircle>(doc));
+            Assert.Equal(10.0, circle.Center.x, 9);
+            Assert.Equal(20.0, circle.Center.y, 9);
+            Assert.Equal(5.0, circle.Radius, 9);
+        }
+    }
+}
