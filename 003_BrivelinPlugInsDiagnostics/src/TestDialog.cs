@@ -114,7 +114,7 @@ namespace Brivelin.PlugIns.Diagnostics
             {
                 // Opening the config can throw, and the message is shown in the box instead of
                 // being passed on.
-                cfg = new CyConfig("productdefaults", false, CyConfigStorageType.AppRoaming);
+                cfg = new CyConfig("productdefaults", false, CyConfigStorageType.LocalUserAppData);
             }
             catch (Exception exc)
             {
@@ -142,7 +142,7 @@ namespace Brivelin.PlugIns.Diagnostics
             {
                 // Only string options with a value are looked up as material names. Other options
                 // are not listed.
-                if (option.ValueType == CyConfigValueType.String && option.Value != null)
+                if (option.ValueType == CyConfigValueType.SystemString && option.Value != null)
                 {
                     if (AECManager.MaterialDatabase.FindMaterial(option.Value as string) != null)
                     {
@@ -409,7 +409,7 @@ namespace Brivelin.PlugIns.Diagnostics
             // The dialog starts at zero. Cancelling leaves all walls unchanged.
             EditValueDialog dlg = new EditValueDialog((double)0.0);
 
-            dlg.ValueType = NumericValueType.Absolute;
+            dlg.ValueType = NumericValueType.Common;
 
             if (dlg.ShowDialog() != DialogResult.OK)
             {
@@ -504,7 +504,7 @@ namespace Brivelin.PlugIns.Diagnostics
                         if (text != null && text.Parent == null)
                         {
                             DialogResult Ack = MessageBox.Show(
-                                String.Format("Found an orphan {0} with text '{1}'.{2}Remove?", text.GetTypeName(TypeNameCase.Lower), text.TextProps.Text, Environment.NewLine),
+                                String.Format("Found an orphan {0} with text '{1}'.{2}Remove?", text.GetTypeName(TypeNameCase.LowerCase), text.TextProps.Text, Environment.NewLine),
                                 "REMOVE WALL?", MessageBoxButtons.YesNo, MessageBoxIcon.Question);
 
                             if (Ack == DialogResult.Yes)
@@ -522,7 +522,7 @@ namespace Brivelin.PlugIns.Diagnostics
                 {
                     // Removal happens after the loop over the foil's objects, so that list is not
                     // changed while it is being enumerated. It is added to undo.
-                    doc.Remove(toRemove, Document.UndoMode.Add);
+                    doc.Remove(toRemove, Document.UndoMode.CreateItem);
                 }
             }
         }
@@ -548,7 +548,7 @@ namespace Brivelin.PlugIns.Diagnostics
                 // View managers are switched off for the whole batch. The flag records whether
                 // this call changed them, so the finally block turns them back on only in that
                 // case, including after an exception.
-                changedViewManEnable = doc.DisableAllViewMans(ViewManEnableToggleFlags.Add);
+                changedViewManEnable = doc.DisableAllViewMans(ViewManEnableToggleFlags.AccumulateUpdates);
 
                 int nModifiedBaseObjects = 0;
 
