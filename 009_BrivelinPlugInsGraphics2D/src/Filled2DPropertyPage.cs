@@ -19,6 +19,11 @@ namespace Brivelin.PlugIns.Graphics2D
 	/// </summary>
 	public class Filled2DPropertyPage : CyUserDialogPage
 	{
+		public Filled2DPropertyPage()
+		{
+		    InitializeComponent();
+		}
+
 		protected override void Dispose(bool disposing)
 		{
 			if (disposing)

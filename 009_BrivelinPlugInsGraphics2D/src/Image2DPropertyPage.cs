@@ -13,6 +13,11 @@ namespace Brivelin.PlugIns.Graphics2D
     /// </summary>
     public class Image2DPropertyPage : CyUserDialogPage
     {
+        public Image2DPropertyPage()
+        {
+            InitializeComponent();
+        }
+
         private System.Windows.Forms.GroupBox LineProperties;
         private System.Windows.Forms.Panel PreviewPanel;
         private Brivelin.CyGUI.Drawing.FillPropertiesPreview FillPreview;

@@ -18,6 +18,11 @@ namespace Brivelin.PlugIns.Graphics2D
 	/// </summary>
 	public class SymbolPropertiesPage : CyUserDialogPage
 	{
+        public SymbolPropertiesPage()
+        {
+            InitializeComponent();
+        }
+
 		//******
         private System.Windows.Forms.GroupBox groupBoxScaling;
         private System.Windows.Forms.RadioButton radioButtonHoldHeight;
