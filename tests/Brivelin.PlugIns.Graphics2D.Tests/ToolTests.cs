@@ -91,5 +91,40 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             Assert.Equal(20.0, circle.Center.y, 9);
             Assert.Equal(5.0, circle.Radius, 9);
         }
+
+        [Fact]
+        public void TheCircleToolByThreePointsPutsTheCircleThroughThem()
+        {
+            Document doc = NewDocument();
+            Feed(doc, new CircleTool(doc, doc.Views[0].ActiveFoil, "Circle", null, Tool.ExclusiveMode.Exclusive, 3, ToolCircle.CircleType.ThreePoints, false),
+                new Vector3(0, 0, 0), new Vector3(2, 0, 0), new Vector3(0, 2, 0));
+
+            BaseCircle circle = Assert.Single(ObjectsOf<BaseCircle>(doc));
+            Assert.Equal(1.0, circle.Center.x, 9);
+            Assert.Equal(1.0, circle.Center.y, 9);
+            Assert.Equal(System.Math.Sqrt(2), circle.Radius, 9);
+        }
+
+        [Fact]
+        public void ThreePointsOnALineGiveNoCircle()
+        {
+            Document doc = NewDocument();
+            Feed(doc, new CircleTool(doc, doc.Views[0].ActiveFoil, "Circle", null, Tool.ExclusiveMode.Exclusive, 3, ToolCircle.CircleType.ThreePoints, false),
+                new Vector3(0, 0, 0), new Vector3(1, 1, 0), new Vector3(2, 2, 0));
+
+            Assert.Empty(ObjectsOf<BaseCircle>(doc));
+        }
+
+        [Fact]
+        public void TheRectangleToolByOneSideTakesTheWidthFromTheThirdPoint()
+        {
+            Document doc = NewDocument();
+            Feed(doc, new RectTool(doc, doc.Views[0].ActiveFoil, "Rect", 3, ToolRectangle.RectType.ThreePoints),
+                new Vector3(0, 0, 0), new Vector3(4, 0, 0), new Vector3(2, 3, 0));
+
+            BaseRect rect = Assert.Single(ObjectsOf<BaseRect>(doc));
+            Assert.Equal(4.0, rect.Width, 9);
+            Assert.Equal(3.0, rect.Height, 9);
+        }
     }
 }
