@@ -98,5 +98,24 @@ namespace Brivelin.Plugins.C1DxfDwg.Tests
         {
             Assert.Throws<NotSupportedException>(() => new CADImage().LoadFromFile("plan.dwg"));
         }
+
+        [Fact]
+        public void LinesTakeTheirOwnOrTheirLayersColourWhiteBecomesBlackAndALayerThatIsOffIsLeftOut()
+        {
+            string tables = "0\nSECTION\n2\nTABLES\n0\nTABLE\n2\nLAYER\n"
+                + "0\nLAYER\n2\nGREEN\n62\n3\n70\n0\n"
+                + "0\nLAYER\n2\nOFF\n62\n-1\n70\n0\n"
+                + "0\nENDTAB\n0\nENDSEC\n";
+            string red = "0\nLINE\n8\n0\n62\n1\n10\n0\n20\n0\n11\n1\n21\n0\n";
+            string byLayer = "0\nLINE\n8\nGREEN\n10\n0\n20\n1\n11\n1\n21\n1\n";
+            string white = "0\nLINE\n8\n0\n62\n7\n10\n0\n20\n2\n11\n1\n21\n2\n";
+            string off = "0\nLINE\n8\nOFF\n10\n0\n20\n3\n11\n1\n21\n3\n";
+            V2DObjectList objects = Import(tables + Header + red + byLayer + white + off + Footer);
+
+            Assert.Equal(3, objects.Count);
+            Assert.Equal(System.Drawing.Color.FromArgb(255, 0, 0).ToArgb(), ((V2DLine)objects[0]).LineProps.LineColor.ToArgb());
+            Assert.Equal(System.Drawing.Color.FromArgb(0, 255, 0).ToArgb(), ((V2DLine)objects[1]).LineProps.LineColor.ToArgb());
+            Assert.Equal(System.Drawing.Color.Black.ToArgb(), ((V2DLine)objects[2]).LineProps.LineColor.ToArgb());
+        }
     }
 }
