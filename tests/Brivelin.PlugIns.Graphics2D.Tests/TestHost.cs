@@ -31,7 +31,9 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
         public string StatusCoord { get; set; }
         public PrintDocument PrintDocument { get; }
         public bool IsApplicationClosing { get; }
-        public UltraToolbarsManager MDIToolBarManager { get; }
+        public UltraToolbarsManager MDIToolBarManager { get; set; }
+        /// <summary>The toolbar setting of each tool (by key) that the main window's setting manager knows.</summary>
+        public readonly System.Collections.Generic.Dictionary<string, eToolBarSetting> ToolbarSettings = new System.Collections.Generic.Dictionary<string, eToolBarSetting>();
         public void UpdateUI() { }
         public void UpdateDocumentUI() { }
         public void UpdateTitleBar() { }
@@ -56,7 +58,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
         public void MenuebarAddTool(ApplicationMenubarEntry menubar, Image toolImage, ToolsData toolDescriptor, int position) { }
         public void ToolbarRemoveTool(ApplicationToolbars toolBar, Guid toolGuid) { }
         public void ToolbarEnableTool(ApplicationToolbars toolBar, Guid toolGuid, bool enable) { }
-        public bool FindToolInToolbarSettingMan(ToolBase tb, ref eToolBarSetting setting) { return false; }
+        public bool FindToolInToolbarSettingMan(ToolBase tb, ref eToolBarSetting setting) { return ToolbarSettings.TryGetValue(tb.Key, out setting); }
         public void ShowCatalogPage() { }
         public void PlugInMenubarAddMenu(Guid menuID, string menuText, Image menuImage) { }
         public void PlugInMenubarRemoveMenu(Guid menuID) { }

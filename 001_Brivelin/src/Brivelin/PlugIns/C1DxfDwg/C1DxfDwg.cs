@@ -127,18 +127,18 @@ namespace Brivelin.Plugins.C1DxfDwg
 		{
 			try
 			{
-				ToolBarSettings.StandardBar.snap = eToolBarSetting.ShowAlways ;
-				ToolBarSettings.StandardBar.showLineWidth = eToolBarSetting.ShowAlways ;
-				ToolBarSettings.StandardBar.showGuides = eToolBarSetting.ShowAlways ;
+				ToolBarSettings.StandardBar.snap = eToolBarSetting.visible ;
+				ToolBarSettings.StandardBar.showLineWidth = eToolBarSetting.visible ;
+				ToolBarSettings.StandardBar.showGuides = eToolBarSetting.visible ;
 
-				ToolBarSettings.WindowsBar.new2DView = eToolBarSetting.ShowAlways ;
-				ToolBarSettings.WindowsBar.tabbedMDI = eToolBarSetting.ShowAlways ;
-				ToolBarSettings.WindowsBar.mdiLayoutCascade = eToolBarSetting.ShowAlways ;
-				ToolBarSettings.WindowsBar.mdiLayoutHorizontalTile = eToolBarSetting.ShowAlways ;
-				ToolBarSettings.WindowsBar.mdiLayoutVerticalTile = eToolBarSetting.ShowAlways ;
-				ToolBarSettings.WindowsBar.savePicture = eToolBarSetting.ShowAlways ;
+				ToolBarSettings.WindowsBar.new2DView = eToolBarSetting.visible ;
+				ToolBarSettings.WindowsBar.tabbedMDI = eToolBarSetting.visible ;
+				ToolBarSettings.WindowsBar.mdiLayoutCascade = eToolBarSetting.visible ;
+				ToolBarSettings.WindowsBar.mdiLayoutHorizontalTile = eToolBarSetting.visible ;
+				ToolBarSettings.WindowsBar.mdiLayoutVerticalTile = eToolBarSetting.visible ;
+				ToolBarSettings.WindowsBar.savePicture = eToolBarSetting.visible ;
 
-				ToolBarSettings.ModificationBar.modificationCategories = eToolBarSetting.ShowAlways ;
+				ToolBarSettings.ModificationBar.modificationCategories = eToolBarSetting.visible ;
 			}
 			catch( Exception E )
 			{
