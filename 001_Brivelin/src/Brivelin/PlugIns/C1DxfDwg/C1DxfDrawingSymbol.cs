@@ -74,7 +74,7 @@ namespace Brivelin.Plugins.C1DxfDwg
 				case TypeNameCase.LowerCase :
 				case TypeNameCase.UpperCase :
 					return ResourceHelper.GetString( "strDXFSymbol" ) ;
-				case TypeNameCase.LowerCasePlural :
+				case TypeNameCase.Plural :
 					return ResourceHelper.GetString( "strDrawingPlural" ) ;
 			}
 		}

@@ -5,6 +5,7 @@ using System.Diagnostics;
 using Brivelin.DalraVel;
 using Brivelin.CyCore;
 using Brivelin.CyCore.V2D;
+using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.PlugIn;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Settings ;
@@ -113,7 +114,7 @@ namespace Brivelin.Plugins.C1DxfDwg
 			this.plugInHost.MenuAddEntry( miImportCFloor ) ;
 
 			///Help
-			PlugInMenuEntry miHelpShow = new PlugInMenuEntry( this, ResourceHelper.GetString( "strHelpDXDDWG" ), MenuCategories.Help, SubMenuCategories.HelpManuals, new MenuEntryEventHandler( OnHelpShow_Click ) ) ; 
+			PlugInMenuEntry miHelpShow = new PlugInMenuEntry( this, ResourceHelper.GetString( "strHelpDXDDWG" ), MenuCategories.Help, SubMenuCategories.PlugInHelp, new MenuEntryEventHandler( OnHelpShow_Click ) ) ; 
 			plugInHost.MenuAddEntry ( miHelpShow ) ;
 
 			//register the Symbol as a BaseObject derived class...	

@@ -19,6 +19,7 @@ using System.Drawing;
 using Brivelin.AECPlus.Tools;
 using A;
 using C = A.KB;
+using Appearance = Infragistics.Win.Appearance;
 
 
 namespace Brivelin.Plugins.C1DxfDwg
@@ -199,7 +200,7 @@ namespace Brivelin.Plugins.C1DxfDwg
             this.numRealLength.MinValue = -9999.0;
             this.numRealLength.Name = C.L(1377);
             this.numRealLength.Value = 1.0;
-            this.numRealLength.ValueType = NumericValueType.Double;
+            this.numRealLength.ValueType = NumericValueType.Common;
             this.numMeasuredLength.BackColor = SystemColors.Control;
             this.numMeasuredLength.BatiValueType = eBatiNumericValueType.GeoLenMeter;
             componentResourceManager.ApplyResources(this.numMeasuredLength, C.L(1404));
@@ -207,7 +208,7 @@ namespace Brivelin.Plugins.C1DxfDwg
             this.numMeasuredLength.MinValue = -9999.0;
             this.numMeasuredLength.Name = C.L(1404);
             this.numMeasuredLength.Value = 1.0;
-            this.numMeasuredLength.ValueType = NumericValueType.Double;
+            this.numMeasuredLength.ValueType = NumericValueType.Common;
             this.numMeasuredLength.Leave += new EventHandler(this.MeasuredLength_Leave);
             componentResourceManager.ApplyResources(appearance2, C.L(1427));
             this.labelMeasuredLength.Appearance = appearance2;

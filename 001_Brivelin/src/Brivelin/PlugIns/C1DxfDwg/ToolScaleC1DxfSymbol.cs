@@ -25,13 +25,13 @@ namespace Brivelin.Plugins.C1DxfDwg
         private readonly BaseObject scaledObject;
 
         public ToolScaleC1DxfSymbol(BaseObject objectToScale, string undoText)
-            : base(objectToScale.Document, objectToScale.Foil, undoText, null, Tool.ExclusiveMode.All)
+            : base(objectToScale.Document, objectToScale.Foil, undoText, null, Tool.ExclusiveMode.Exclusive)
         {
             // Points may be picked off the working plane, so the measured length is a full 3D
             // distance.
             this.restrictToWorkingPlane = false;
             this.scaledObject = objectToScale;
-            this.cursor = new CursorStandard(this, CursorStandard.CursorType.Zoom_3D);
+            this.cursor = new CursorStandard(this, CursorStandard.CursorType.RubberLine);
         }
 
         protected override Result TransferPoint(Vector3 point)
@@ -54,7 +54,7 @@ namespace Brivelin.Plugins.C1DxfDwg
                     ScaleDlg scaleDlg = new ScaleDlg(num);
                     if (scaleDlg.ShowDialog() != DialogResult.OK)
                     {
-                        return Result.Aborted;
+                        return Result.Abort;
                     }
 
                     // The update flag from InitializeUpdate must be passed back to FinalizeUpdate;
@@ -94,7 +94,7 @@ namespace Brivelin.Plugins.C1DxfDwg
             catch (Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Aborted;
+                return Result.Abort;
             }
         }
     }

@@ -67,7 +67,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
             this.numericBoxViewDimY.MinValue = -9999D;
             this.numericBoxViewDimY.Name = "numericBoxViewDimY";
             this.numericBoxViewDimY.Value = 1D;
-            this.numericBoxViewDimY.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Absolute;
+            this.numericBoxViewDimY.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             // 
             // label5
             // 
@@ -83,7 +83,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
             this.numericBoxViewDimX.MinValue = -9999D;
             this.numericBoxViewDimX.Name = "numericBoxViewDimX";
             this.numericBoxViewDimX.Value = 1D;
-            this.numericBoxViewDimX.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Absolute;
+            this.numericBoxViewDimX.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             // 
             // label4
             // 
@@ -105,7 +105,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
             // m_numericEditorScaleData
             // 
             this.m_numericEditorScaleData.BackColor = System.Drawing.SystemColors.Control;
-            this.m_numericEditorScaleData.BatiValueType = Brivelin.AECPlus.Tools.eBatiNumericValueType.Absolute;
+            this.m_numericEditorScaleData.BatiValueType = Brivelin.AECPlus.Tools.eBatiNumericValueType.Common;
             this.m_numericEditorScaleData.DecimalPlaces = 6;
             resources.ApplyResources(this.m_numericEditorScaleData, "m_numericEditorScaleData");
             this.m_numericEditorScaleData.MaxValue = 9999D;
@@ -128,7 +128,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
             this.numericBoxViewScale.MinValue = -9999D;
             this.numericBoxViewScale.Name = "numericBoxViewScale";
             this.numericBoxViewScale.Value = 1D;
-            this.numericBoxViewScale.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Absolute;
+            this.numericBoxViewScale.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             // 
             // label2
             // 
@@ -144,7 +144,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
             this.numericBoxViewDimScale.MinValue = -9999D;
             this.numericBoxViewDimScale.Name = "numericBoxViewDimScale";
             this.numericBoxViewDimScale.Value = 1D;
-            this.numericBoxViewDimScale.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Absolute;
+            this.numericBoxViewDimScale.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             // 
             // label1
             // 
@@ -170,7 +170,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
             this.numericBoxDwgHeight.MinValue = -9999D;
             this.numericBoxDwgHeight.Name = "numericBoxDwgHeight";
             this.numericBoxDwgHeight.Value = 1D;
-            this.numericBoxDwgHeight.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Absolute;
+            this.numericBoxDwgHeight.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             // 
             // label6
             // 
@@ -186,7 +186,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
             this.numericBoxDwgWidth.MinValue = -9999D;
             this.numericBoxDwgWidth.Name = "numericBoxDwgWidth";
             this.numericBoxDwgWidth.Value = 1D;
-            this.numericBoxDwgWidth.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Absolute;
+            this.numericBoxDwgWidth.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             // 
             // label7
             // 

@@ -168,7 +168,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
                 sketch.Filling.FillColor = Color.FromArgb(50, Color.Red);
 
                 sketch.Filling.BackColor = Color.WhiteSmoke;
-                sketch.Filling.FillStyle = FillStyle.Colour;
+                sketch.Filling.FillStyle = FillStyle.Solid;
 
                 sketch.LineProps.LineColor = Color.Blue;
                 sketch.LineProps.Width = 1.0f;
@@ -189,7 +189,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
                 sketch.Filling.FillColor = Color.FromArgb(75, Color.Gray);
 
                 sketch.Filling.BackColor = Color.WhiteSmoke;
-                sketch.Filling.FillStyle = FillStyle.Colour;
+                sketch.Filling.FillStyle = FillStyle.Solid;
 
                 sketch.LineProps.LineColor = Color.Black;
                 sketch.LineProps.Width = 1.0f;
@@ -210,7 +210,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
                 sketch.Filling.FillColor = Color.Gray;
 
                 sketch.Filling.BackColor = Color.WhiteSmoke;
-                sketch.Filling.FillStyle = FillStyle.Colour;
+                sketch.Filling.FillStyle = FillStyle.Solid;
 
                 sketch.LineProps.LineColor = Color.Black;
                 sketch.LineProps.Width = 1.0f;
@@ -263,13 +263,13 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
                 // This guard stops control updates made below from re-entering this method.
                 if (updatingDialogData)
                 {
-                    return UpdateDialogDataResult.None;
+                    return UpdateDialogDataResult.NoOperation;
                 }
 
                 View2DProperties data = Data as View2DProperties;
                 if (data == null)
                 {
-                    return UpdateDialogDataResult.BadDialogData;
+                    return UpdateDialogDataResult.DataTypeInvalid;
                 }
 
                 updatingDialogData = true;
@@ -307,7 +307,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
 
                     b = UpdateSketch();
 
-                    updateDialogDataResult = UpdateDialogDataResult.AppliedDialogData;
+                    updateDialogDataResult = UpdateDialogDataResult.DataValidated;
                 }
                 else
                 {
@@ -315,7 +315,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
                     // dimension boxes keep their current values.
                     this.numericEditor1.Value = data.Scale;
 
-                    updateDialogDataResult = UpdateDialogDataResult.UpdatedDialog;
+                    updateDialogDataResult = UpdateDialogDataResult.DialogUpdated;
                 }
 
                 updatingDialogData = false;
@@ -326,7 +326,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
 
-                return UpdateDialogDataResult.None;
+                return UpdateDialogDataResult.NoOperation;
             }
         }
 
