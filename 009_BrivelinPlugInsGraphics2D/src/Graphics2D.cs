@@ -3,6 +3,8 @@ using System.Collections;
 using System.Drawing;
 using System.Windows.Forms;
 using Brivelin.CyCore;
+using Brivelin.CyCore.Collections;
+using Settings = Brivelin.CyCore.Settings;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.PlugIn;
 using Brivelin.CyCore.Tools;
@@ -486,18 +488,18 @@ namespace Brivelin.PlugIns.Graphics2D
 			try
 			{
 				// Tool-Bars mit entsprechenden Werkzeugen einrichten
-				Settings.ToolBarSettings.StandardBar.grid = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.StandardBar.snap = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.StandardBar.showLineWidth = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.StandardBar.showGuides = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.WindowsBar.tabbedMDI = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.WindowsBar.mdiLayoutCascade = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.WindowsBar.mdiLayoutHorizontalTile = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.WindowsBar.mdiLayoutVerticalTile = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.WindowsBar.savePicture = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.WindowsBar.graphicsView = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.ModificationBar.modificationCategories = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.MainMenu.SettingsMenu.customHatchEdit = Settings.eToolBarSetting.eToolMenu;
+				Settings.ToolBarSettings.StandardBar.grid = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.StandardBar.snap = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.StandardBar.showLineWidth = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.StandardBar.showGuides = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.WindowsBar.tabbedMDI = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.WindowsBar.mdiLayoutCascade = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.WindowsBar.mdiLayoutHorizontalTile = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.WindowsBar.mdiLayoutVerticalTile = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.WindowsBar.savePicture = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.WindowsBar.graphicsView = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.ModificationBar.modificationCategories = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.MainMenu.SettingsMenu.customHatchEdit = Settings.eToolBarSetting.visible;
 			}
 			catch (Exception e)
 			{
@@ -925,7 +927,7 @@ namespace Brivelin.PlugIns.Graphics2D
 								new PolyTool(iv.Document,
 											 iv.ActiveFoil,
 											 ResourceHelper.GetString("PolygoneLine"),
-											 ToolPolygon.PolyType.PolyLine);
+											 ToolPolygon.PolyType.Open);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -956,7 +958,7 @@ namespace Brivelin.PlugIns.Graphics2D
 								new PolyTool(iv.Document,
 											 iv.ActiveFoil,
 											 ResourceHelper.GetString("PolygoneLine"),
-											 ToolPolygon.PolyType.Polygon);
+											 ToolPolygon.PolyType.Closed);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}

@@ -126,5 +126,31 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             Assert.Equal(4.0, rect.Width, 9);
             Assert.Equal(3.0, rect.Height, 9);
         }
+
+        [Fact]
+        public void ThePolylineToolPutsAnOpenPolylineWhenFinished()
+        {
+            Document doc = NewDocument();
+            PolyTool tool = new PolyTool(doc, doc.Views[0].ActiveFoil, "Polyline", ToolPolygon.PolyType.Open);
+            Feed(doc, tool, new Vector3(0, 0, 0), new Vector3(4, 0, 0), new Vector3(4, 3, 0));
+            tool.Finish(false);
+
+            BasePoly poly = Assert.Single(ObjectsOf<BasePoly>(doc));
+            Assert.False(poly.Polygon.Closed);
+            Assert.Equal(new[] { 0.0, 4.0, 4.0 }, poly.Polygon.Points.Select(p => p.x).ToArray());
+            Assert.Equal(new[] { 0.0, 0.0, 3.0 }, poly.Polygon.Points.Select(p => p.y).ToArray());
+        }
+
+        [Fact]
+        public void ThePolygonToolClosesThePolygonOnItsFirstPoint()
+        {
+            Document doc = NewDocument();
+            Feed(doc, new PolyTool(doc, doc.Views[0].ActiveFoil, "Polygon", ToolPolygon.PolyType.Closed),
+                new Vector3(0, 0, 0), new Vector3(4, 0, 0), new Vector3(4, 3, 0), new Vector3(0, 0, 0));
+
+            BasePoly poly = Assert.Single(ObjectsOf<BasePoly>(doc));
+            Assert.True(poly.Polygon.Closed);
+            Assert.Equal(3, poly.Polygon.PointCount);
+        }
     }
 }

@@ -71,7 +71,10 @@ namespace Brivelin.CyCore.Tools
          DoneByEnter = 1,
          NoPointConstruction = 2,
          ProcessingMouseWheel = 4,
-         PermanentOptionsControl = 8
+         PermanentOptionsControl = 8,
+         // Named by the 2D graphics plug-in's line selection tools (009).
+         UndoOnStop = 16,
+         Target = 32
       }
 
       public Tool(Document doc, BFoil foil, string undoText, Cursor cursor, ExclusiveMode exclusiveMode)

@@ -56,10 +56,10 @@ namespace Brivelin.PlugIns.Graphics2D.Objects
 		{
 			switch (nameCase)
 			{
-			case TypeNameCase.SINGULAR:
+			case TypeNameCase.Singular:
 				return ResourceHelper.GetString("strSeperateLine");
 
-			case TypeNameCase.PLURAL:
+			case TypeNameCase.Plural:
 				return ResourceHelper.GetString("strSeperateLines");
 
 			default:
@@ -86,7 +86,7 @@ namespace Brivelin.PlugIns.Graphics2D.Objects
 			// Floating view managers stay disabled while the lines are edited. The returned flag
 			// says whether anything was switched off, and the finally block re-enables them only
 			// in that case.
-			bool activeChanged = hostDoc.DisableAllViewMans(ViewManEnableToggleFlags.FLOATING);
+			bool activeChanged = hostDoc.DisableAllViewMans(ViewManEnableToggleFlags.AccumulateUpdates);
 			try
 			{
 				BaseLineSeperate objSeperator = new BaseLineSeperate(hostDoc, properties);
@@ -146,7 +146,7 @@ namespace Brivelin.PlugIns.Graphics2D.Objects
 						string undoName = ResourceHelper.GetString("strSeperateLine");
 
 						// - Delete current selections, but save them before into undo stack
-						hostDoc.DocUndoManager.OpenEntry(UndoManager.UndoType.UT_REMOVE, undoName);
+						hostDoc.DocUndoManager.OpenEntry(UndoManager.UndoType.Deleted, undoName);
 
 						// Save the original selected items into undo stack...
 						foreach (SeperatedLine line in toBeRemoved)
@@ -163,7 +163,7 @@ namespace Brivelin.PlugIns.Graphics2D.Objects
 							// Each original is removed and inserted again with NO_UNDO, keeping
 							// the same element but with the first piece's end points. Only the two
 							// entries opened here record the operation.
-							hostDoc.Remove(line.theSeperatedElement, Document.UndoMode.NO_UNDO);
+							hostDoc.Remove(line.theSeperatedElement, Document.UndoMode.None);
 
 							// If we have spitted something, modify the orignal element to be sure
 							// its encaspulated correctly by line.theNewElements[0]
@@ -171,18 +171,18 @@ namespace Brivelin.PlugIns.Graphics2D.Objects
 							line.theSeperatedElement.EndPoint = line.theNewElements[0].EndPoint;
 
 							// Add the first new element, reusing the updated original seperated element
-							hostDoc.InsertExclusively(line.theSeperatedElement, theTool.StartViewMap, Document.UndoMode.NO_UNDO);
+							hostDoc.InsertExclusively(line.theSeperatedElement, theTool.StartViewMap, Document.UndoMode.None);
 						}
 
 						// - Add new elemnts into model, but save them before into undo stack
-						hostDoc.DocUndoManager.OpenEntry(UndoManager.UndoType.UT_ADD, undoName);
+						hostDoc.DocUndoManager.OpenEntry(UndoManager.UndoType.Inserted, undoName);
 
 						// Insert all the splitted parts, while saving them into undo stack...
 						foreach (BaseLine toInsert in toBeInserted)
 						{
 							// Each extra piece is added to the add entry before it is inserted.
 							bool retVal = hostDoc.DocUndoManager.AddElement(toInsert);
-							hostDoc.InsertExclusively(toInsert, theTool.StartViewMap, Document.UndoMode.NO_UNDO);
+							hostDoc.InsertExclusively(toInsert, theTool.StartViewMap, Document.UndoMode.None);
 						}
 
 						// Close previous undo entry
@@ -194,7 +194,7 @@ namespace Brivelin.PlugIns.Graphics2D.Objects
 			{
 				// Failures are logged as warnings with only the stack trace and are not rethrown.
 				// The caller cannot tell a failed cut from a finished one.
-				Logging.Log(null, ex.StackTrace, LoggingType.WARNING);
+				Logging.Log(null, ex.StackTrace, LoggingType.Warning);
 			}
 			// Cleanup:
 			finally

@@ -254,7 +254,7 @@ namespace Brivelin.PlugIns.Graphics2D.Objects
 				}
 				catch(Exception ex)
 				{
-					Logging.Log(null, ex.StackTrace, LoggingType.WARNING);
+					Logging.Log(null, ex.StackTrace, LoggingType.Warning);
 				}
 			}
 			// ***************************************************
@@ -334,7 +334,7 @@ namespace Brivelin.PlugIns.Graphics2D.Objects
 				}
 				catch (Exception ex)
 				{
-					Logging.Log(null, ex.StackTrace, LoggingType.WARNING);
+					Logging.Log(null, ex.StackTrace, LoggingType.Warning);
 				}
 			}
 			// ***************************************************

@@ -69,7 +69,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
                     if (MultiSelect)
                     {
                         ShiftSelectionActive = true;
-                        return Result.Kept;
+                        return Result.GoOn;
                     }
                 }
                 return base.OnKeyDown(sender, e, viewMap);
@@ -77,7 +77,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
             catch (System.Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Kept;
+                return Result.GoOn;
             }
         }
         #endregion
@@ -93,7 +93,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
             catch (System.Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Kept;
+                return Result.GoOn;
             }
         }
         #endregion
@@ -108,12 +108,12 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
                     menu = contextMenu;
                     FillMenu();
                 }
-                return Result.Kept;
+                return Result.GoOn;
             }
             catch (System.Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Kept;
+                return Result.GoOn;
             }
         }
         #endregion
@@ -123,7 +123,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
             try
             {
                 base.Menu_ExitClick(sender, e);
-                Document.ToolStack.Pop(Result.Ended);
+                Document.ToolStack.Pop(Result.Exit);
             }
             catch (System.Exception ex)
             {
@@ -205,12 +205,12 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
                 {
                     AddSelectedObject(ShiftSelectionActive, iBL);
                 }
-                return Result.Kept;
+                return Result.GoOn;
             }
             catch (System.Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Kept;
+                return Result.GoOn;
             }
         }
         

@@ -162,7 +162,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
             catch (System.Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Kept;
+                return Result.GoOn;
             }
         }
         public override Result OnMouseMove(object sender, MouseEventArgs e, IViewMapGeo viewMap)
@@ -177,7 +177,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
             catch (Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Kept;
+                return Result.GoOn;
             }
         }
         protected override Result TransferPoint(Vector3 point)
@@ -208,7 +208,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
                         selectedObjects.Add(bLP1);
                         
                     }
-                    return Result.Kept;
+                    return Result.GoOn;
                 }
                 else
                 {
@@ -236,7 +236,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
                     // Without a line-select cursor the tool stays active instead of ending.
                     if (cursor == null)
                     {
-                        return Result.Kept;
+                        return Result.GoOn;
                     }
                     // The rubber-band line is removed before leaving, so it does not stay drawn on
                     // the shared cursor.
@@ -248,14 +248,14 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
             catch (Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Kept;
+                return Result.GoOn;
             }
         }
         public override void Menu_ExitClick(object sender, EventArgs e)
         {
             base.Menu_ExitClick(sender, e);
             // Exiting from the menu also removes this tool from the stack and reports it as ended.
-            Document.ToolStack.Pop(Result.Ended);
+            Document.ToolStack.Pop(Result.Exit);
         }
         public override void SetStatusbarText()
         {

@@ -150,7 +150,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
                     
                     // A click that hits nothing still returns Ok, so the tool keeps running.
                     if (plane == null)
-                        return Tool.Result.Ok;
+                        return Tool.Result.GoOn;
 
                     if (obj is Line3)
                     {
@@ -174,12 +174,12 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
                     }
                 }
              
-                return Tool.Result.Ok;
+                return Tool.Result.GoOn;
             }
             catch (Exception e)
             {
                 Logging.Log(this, e.StackTrace, LoggingType.Error);
-                return Tool.Result.Ok;
+                return Tool.Result.GoOn;
             }
 		}
 
@@ -250,12 +250,12 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
                 // new selection.
                 RefreshCursor();
 
-                return Tool.Result.Ok;
+                return Tool.Result.GoOn;
             }
             catch (Exception e)
             {
                 Logging.Log(this, e.StackTrace, LoggingType.Error);
-                return Tool.Result.Ok;
+                return Tool.Result.GoOn;
             }
         }      
 	}

@@ -8,7 +8,7 @@ namespace Brivelin.CyMath.Collections
     /// <summary>
     /// Typed enumerator of a Triangle3List.
     /// </summary>
-    public interface ITriangle3Enumerator : IEnumerator
+    public interface ITriangle3Enumerator : IEnumerator, IDisposable
     {
         /// <summary>The element at the enumerator's position.</summary>
         new Triangle3 Current { get; }

@@ -1136,6 +1136,9 @@ namespace Brivelin.CyMath.Collections {
                 _count = _data.Count;
                 _index = -1;
             }
+
+            public void Dispose() {
+            }
         }
 
         #endregion
