@@ -42,6 +42,7 @@ namespace Brivelin.PlugIns.Diagnostics.Tests
                 Assert.Equal(new[] { eToolBarSetting.visible.ToString(), eToolBarSetting.disable_tooltip.ToString() }, rows.Cast<DataRowView>().Select(r => (string)r["Category"]).ToArray());
                 Assert.IsType<Bitmap>(rows[1]["Image"]);
             }
+            host.Dispose();
         }
     }
 }

@@ -11,7 +11,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
 {
     /// <summary>Starts the core with an MDI host, as the program does before its plug-ins draw. The message boxes the
     /// core shows on the way (a missing data file warns with one) are closed as a user would.</summary>
-    public class CoreFixture
+    public class CoreFixture : System.IDisposable
     {
         public readonly TestHost Host = new TestHost();
         private readonly System.Windows.Forms.Timer boxCloser = new System.Windows.Forms.Timer { Interval = 100 };
@@ -31,6 +31,14 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             Application.RegisterCoreBaseProperties();
             Application.MDIParent = Host;
             Host.Show();
+        }
+
+        /// <summary>The host window and the box closer end with the tests, not with the process.</summary>
+        public void Dispose()
+        {
+            boxCloser.Dispose();
+            Host.Close();
+            Host.Dispose();
         }
     }
 
