@@ -74,7 +74,10 @@ namespace Brivelin.CyCore.Tools
          PermanentOptionsControl = 8,
          NoCursor = 16,
          RetainTransformationCS = 32,
-         Universal2D = 64
+         Universal2D = 64,
+         // Named by the 2D graphics plug-in's line selection tools (009).
+         UndoOnStop = 128,
+         Target = 256
       }
 
       public Tool(Document doc, BFoil foil, string undoText, Cursor cursor, ExclusiveMode exclusiveMode)

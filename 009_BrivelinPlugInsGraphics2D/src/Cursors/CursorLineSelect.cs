@@ -7,8 +7,6 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using System.Drawing;
 using System.Collections;
-using Brivelin.PlugIns.Graphics2D.Flags;
-using Brivelin.CyCore.Base;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.PrilaZo;
@@ -76,7 +74,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             catch (Exception e)
             {
 
-                Logging.Log(this, e.StackTrace, LoggingType.Logistic);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
         }
 
@@ -96,7 +94,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             }
             catch (System.Exception e)
             {
-                Logging.Log(this, "drawPlaneSelectedObjects: Fehler", e, LoggingType.Logistic);
+                Logging.Log(this, "drawPlaneSelectedObjects: Fehler", e, LoggingType.Error);
             }            
         }
 
@@ -120,7 +118,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.Logistic);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
         }
 
@@ -144,7 +142,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.Logistic);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
         }
 
@@ -167,7 +165,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.Logistic);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
         }
 
@@ -205,7 +203,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             }
             catch (Exception e)
             {
-                Logging.Log(this, "drawBoxFromBaseLine", e, LoggingType.Logistic);
+                Logging.Log(this, "drawBoxFromBaseLine", e, LoggingType.Error);
             }
         }
 

@@ -10,7 +10,6 @@ using Brivelin.CyCore.Collections ;
 using Brivelin.CyCore.Graphics2D ;
 using Brivelin.CyCore.Tools ;
 using Brivelin.CyCore.V2D ;
-using Brivelin.CyCore.Command ;
 using Brivelin.CyMath ;
 using Brivelin.CyGUI.Base ;
 
@@ -75,7 +74,7 @@ namespace Brivelin.Plugins.C1DxfDwg
 				case TypeNameCase.LowerCase :
 				case TypeNameCase.UpperCase :
 					return ResourceHelper.GetString( "strDXFSymbol" ) ;
-				case TypeNameCase.LowerCasePlural :
+				case TypeNameCase.Plural :
 					return ResourceHelper.GetString( "strDrawingPlural" ) ;
 			}
 		}

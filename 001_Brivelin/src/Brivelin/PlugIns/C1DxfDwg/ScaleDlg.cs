@@ -7,30 +7,19 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Graphics3D;
-using Brivelin.CyCore.Styles;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.UI;
-using Brivelin.CyCore.Utils;
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.V3D;
-using Brivelin.CyCore.Attributes;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
-using Brivelin.CyGUI.Cursors;
-using Brivelin.CyGUI.Docking;
-using Brivelin.CyGUI.Editors;
-using Brivelin.CyGUI.Forms;
-using Brivelin.CyGUI.GridView;
-using Brivelin.CyGUI.InfGrid;
 using System.Drawing;
 using Brivelin.AECPlus.Tools;
-using Brivelin.CyGUI.PropertyGrid;
 using A;
 using C = A.KB;
+using Appearance = Infragistics.Win.Appearance;
 
 
 namespace Brivelin.Plugins.C1DxfDwg
@@ -211,7 +200,7 @@ namespace Brivelin.Plugins.C1DxfDwg
             this.numRealLength.MinValue = -9999.0;
             this.numRealLength.Name = C.L(1377);
             this.numRealLength.Value = 1.0;
-            this.numRealLength.ValueType = NumericValueType.Double;
+            this.numRealLength.ValueType = NumericValueType.Common;
             this.numMeasuredLength.BackColor = SystemColors.Control;
             this.numMeasuredLength.BatiValueType = eBatiNumericValueType.GeoLenMeter;
             componentResourceManager.ApplyResources(this.numMeasuredLength, C.L(1404));
@@ -219,7 +208,7 @@ namespace Brivelin.Plugins.C1DxfDwg
             this.numMeasuredLength.MinValue = -9999.0;
             this.numMeasuredLength.Name = C.L(1404);
             this.numMeasuredLength.Value = 1.0;
-            this.numMeasuredLength.ValueType = NumericValueType.Double;
+            this.numMeasuredLength.ValueType = NumericValueType.Common;
             this.numMeasuredLength.Leave += new EventHandler(this.MeasuredLength_Leave);
             componentResourceManager.ApplyResources(appearance2, C.L(1427));
             this.labelMeasuredLength.Appearance = appearance2;
