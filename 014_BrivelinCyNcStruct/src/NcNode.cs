@@ -13,7 +13,7 @@ namespace Brivelin.CyNcStruct
     /// daran verknüpft, außer eAddNode-Kindern, die ihr Solid behalten.
     /// </summary>
     [Serializable]
-    public class NcNode : NcBaseNode
+    public partial class NcNode : NcBaseNode
     {
         #region Constructor
 

@@ -16,6 +16,15 @@ namespace Brivelin.CyNcStruct
         eTop = 4,
         eFront = 5,
         eBack = 6,
-        eCenter = 7
+        eCenter = 7,
+        // Seiten eines Balkens für NcPage (Ober-/Unterseite, Stirnseite am Anfang).
+        eRafterA = 8,
+        eRafterB = 9,
+        BeamY_Z = 10,
+        PlaneXY = 11,
+        PlaneYZ = 12,
+        SOLIDBOARD = 13,
+        STOKE = 14,
+        CondenserMode = 15
     }
 }

@@ -1,0 +1,140 @@
+namespace Brivelin.CyNcStruct
+{
+    using System;
+    using Brivelin.CyMath;
+    using Brivelin.CyNcStruct.Lib3D;
+    using Brivelin.CyNcStruct.Solids;
+    using Brivelin.PrilaZo;
+
+    /// <summary>
+    /// Balken- und Gruppenknoten: ein Balken ist ein Knoten, dessen Bewegung die Achslage ist und
+    /// dessen Solid ein Quader (Länge, Breite, Höhe) ist, nach der Achslage (eAxisPosture) verschoben.
+    /// </summary>
+    public partial class NcNode
+    {
+        /// <summary>
+        /// Logischer Knoten (nur Gruppe, ohne eigenes Solid) unter diesem Knoten.
+        /// </summary>
+        public NcNode CreateLogicalNode(string name)
+        {
+            NcNode node = new NcNode(this);
+            node.Name = name;
+            node.mLogical = true;
+            return this.AddClient(node);
+        }
+
+        /// <summary>
+        /// Balken längs der Achse axis (Org bis End) unter diesem Knoten.
+        /// </summary>
+        public NcNode CreateBeamNode(bool withBeams, string name, RayXYZ axis, eAxisPosture posture, double width, double height, int matID)
+        {
+            if (axis == null || axis.Dir.Length < 1e-9) return null;
+            return CreateBeamNode(withBeams, name, Matrix34.FromTwoPoints(axis.Org, axis.End), posture, axis.Dir.Length, width, height, matID);
+        }
+
+        /// <summary>
+        /// Balken der Länge length längs der x-Achse von matrix unter diesem Knoten.
+        /// </summary>
+        public NcNode CreateBeamNode(bool withBeams, string name, Matrix34 matrix, eAxisPosture posture, double length, double width, double height, int matID)
+        {
+            try
+            {
+                NcNode node = new NcNode(this);
+                node.Name = name;
+                node.MaterialID = matID;
+                node.Movements.Add(new NcMovementMatrix(matrix));
+
+                SolidBrick brick = new SolidBrick(node, name, null, null, null);
+                brick.Parameter[0].mVal.dVal = length;
+                brick.Parameter[1].mVal.dVal = width;
+                brick.Parameter[2].mVal.dVal = height;
+                brick.MaterialID = matID;
+                brick.Movements.Add(new NcMovementTranslation(new Vector3(0.5 * length, 0.0, 0.0) + PostureOffset(posture, width, height)));
+                node.Solids.Add(brick);
+                return this.AddClient(node);
+            }
+            catch (Exception LogE)
+            {
+                Logging.Log(this, LogE.StackTrace);
+            }
+            return null;
+        }
+
+        /// <returns>Mitte des Querschnitts, von der Achse aus gesehen.</returns>
+        private static Vector3 PostureOffset(eAxisPosture posture, double width, double height)
+        {
+            switch (posture)
+            {
+                case eAxisPosture.eYPos: return new Vector3(0.0, 0.0, -0.5 * height);
+                case eAxisPosture.eYNeg:
+                case eAxisPosture.XL: return new Vector3(0.0, 0.0, 0.5 * height);
+                case eAxisPosture.eZPos: return new Vector3(0.0, 0.5 * width, -0.5 * height);
+                case eAxisPosture.eZNeg: return new Vector3(0.0, -0.5 * width, -0.5 * height);
+                default: return new Vector3(0.0, 0.0, 0.0);
+            }
+        }
+
+        /// <summary>
+        /// Quader des Balkens: Länge, Breite, Höhe und die Matrix seiner Mitte (global oder zum Vater).
+        /// </summary>
+        internal bool GetBeamBox(bool global, out double length, out double width, out double height, out Matrix34 boxMatrix)
+        {
+            length = width = height = 0.0;
+            boxMatrix = null;
+            SolidBrick brick = this.GetSolid(0) as SolidBrick;
+            if (brick == null) return false;
+            length = brick.Parameter[0].mVal.dVal;
+            width = brick.Parameter[1].mVal.dVal;
+            height = brick.Parameter[2].mVal.dVal;
+            Matrix34 solidLocal, nodeLocal;
+            int cnt;
+            brick.ComputeLocalMatrix(out solidLocal, out cnt);
+            if (global)
+            {
+                nodeLocal = this.ComputeGlobalMatrix();
+            }
+            else
+            {
+                this.ComputeLocalMatrix(out nodeLocal, out cnt);
+            }
+            boxMatrix = (solidLocal ?? new Matrix34()) * (nodeLocal ?? new Matrix34());
+            return true;
+        }
+
+        /// <summary>
+        /// Verschiebt den Knoten um matrix (nach seiner bisherigen Lage). Ohne withBeams behalten
+        /// die Kindknoten ihre Lage.
+        /// </summary>
+        public bool TransformCoordinates(bool withBeams, Matrix34 matrix)
+        {
+            try
+            {
+                if (matrix == null) return false;
+                this.Movements.Add(new NcMovementMatrix(matrix));
+                this.mMatrix = null;
+                if (!withBeams)
+                {
+                    Matrix34 inverse = Matrix34.Invert(matrix);
+                    foreach (NcNode client in this.mClients)
+                    {
+                        client.Movements.Add(new NcMovementMatrix(inverse));
+                        client.mMatrix = null;
+                    }
+                }
+                return true;
+            }
+            catch (Exception LogE)
+            {
+                Logging.Log(this, LogE.StackTrace);
+            }
+            return false;
+        }
+
+        /// <returns>true, wenn point näher am Anfang als am Ende des Balkens liegt.</returns>
+        public bool BeamIsPointOnBegin(Vector3 point)
+        {
+            RayXYZ axis = new NcPage(this, eRefPageTyp.eCenter).GetRay(0.0, 0.0);
+            return (point - axis.Org).Length <= (point - axis.End).Length;
+        }
+    }
+}

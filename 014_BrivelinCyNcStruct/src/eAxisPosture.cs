@@ -1,0 +1,28 @@
+using System;
+
+namespace Brivelin.CyNcStruct
+{
+    /// <summary>
+    /// Lage des Balkenquerschnitts zu seiner Achse (NcNode.CreateBeamNode). Im Achssystem läuft x
+    /// längs der Achse, y waagrecht quer, z so weit wie möglich nach oben; die Breite liegt in y,
+    /// die Höhe in z.
+    /// </summary>
+    [Serializable]
+    public enum eAxisPosture
+    {
+        /// <summary>Die Achse liegt in der Mitte des Querschnitts.</summary>
+        eCenter = 0,
+        /// <summary>Die Achse liegt mittig auf der Oberseite; der Balken hängt darunter.</summary>
+        eYPos = 1,
+        /// <summary>Die Achse liegt mittig auf der Unterseite; der Balken steht darauf.</summary>
+        eYNeg = 2,
+        /// <summary>Die Achse liegt auf der Oberkante der -y-Seite; der Balken liegt auf +y daneben.</summary>
+        eZPos = 3,
+        /// <summary>Die Achse liegt auf der Oberkante der +y-Seite; der Balken liegt auf -y daneben.</summary>
+        eZNeg = 4,
+        /// <summary>Die Achse liegt in der Mitte des Querschnitts.</summary>
+        eXPos = 5,
+        /// <summary>Die Achse liegt mittig auf der Unterseite (Bretter, die auf ihr liegen).</summary>
+        XL = 6
+    }
+}
