@@ -24,13 +24,22 @@ namespace Brivelin.CyNcStruct.Solids
     /// <summary>
     /// Erzeugendes NC-Objekt; kann null sein.
     /// </summary>
-    internal NcBaseSolid mNcRef;
+    public NcBaseSolid mNcRef;
     /// <summary>
     /// Zusatzinformation des Erzeugers.
     /// </summary>
     internal object mTag;
 
     #endregion Field
+
+    /// <summary>
+    /// Zusatzinformation des Erzeugers.
+    /// </summary>
+    public object Tag
+    {
+      get { return this.mTag; }
+      set { this.mTag = value; }
+    }
 
     #region Constructor
 

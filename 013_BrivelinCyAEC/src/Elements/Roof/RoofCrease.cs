@@ -372,6 +372,14 @@ namespace Brivelin.CyAEC.Elements.Roof
         }
 
         /// <summary>
+        /// The frame of the crease's roof plane (its roof engine crease's); null before one is built.
+        /// </summary>
+        public Matrix34 GetMatrix()
+        {
+            return mCreaseReference == null ? null : mCreaseReference.ComputeMatrix();
+        }
+
+        /// <summary>
         /// The roof windows placed in this crease; null until the first is placed.
         /// </summary>
         public BaseObjectCollList RoofWindowList

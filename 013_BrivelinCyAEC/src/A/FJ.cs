@@ -1,0 +1,52 @@
+using GarmeZo;
+using Brivelin.CyNcStruct;
+using Brivelin.CyNcStruct.Lib3D;
+using Brivelin.CyAEC.Elements.Roof;
+
+namespace A
+{
+    /// <summary>
+    /// The roof edges a beam axis ends at: mg at its start, M at its end (either may be null).
+    /// Kept as the Tag of a beam's axis (or of the purlin template on it), so the saw cuts at an
+    /// edge find the beams that end there.
+    /// </summary>
+    internal class FJ
+    {
+        public GarmeZoEdge mg;
+
+        public GarmeZoEdge M;
+
+        public FJ(GarmeZoEdge startEdge, GarmeZoEdge endEdge)
+        {
+            mg = startEdge;
+            M = endEdge;
+        }
+
+        /// <summary>
+        /// The axis of the beam node (its Tag) and the edge pair on it; false if either is missing.
+        /// </summary>
+        public static bool L(NcNode node, out RayXYZ axis, out FJ edges)
+        {
+            axis = node == null ? null : node.Tag as RayXYZ;
+            edges = null;
+            if (axis == null)
+            {
+                return false;
+            }
+            edges = axis.Tag as FJ;
+            if (edges == null && axis.Tag is TemplatePurlin)
+            {
+                edges = (axis.Tag as TemplatePurlin).Tag as FJ;
+            }
+            return edges != null;
+        }
+
+        public static FJ L(NcNode node)
+        {
+            RayXYZ axis;
+            FJ edges;
+            L(node, out axis, out edges);
+            return edges;
+        }
+    }
+}

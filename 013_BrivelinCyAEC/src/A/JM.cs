@@ -1,0 +1,43 @@
+using Brivelin.CyMath;
+using Brivelin.CyMath.Collections;
+using Brivelin.CyMath.Geo3D;
+using GarmeZo;
+using Brivelin.CyAEC.Elements.Roof;
+
+namespace A
+{
+    /// <summary>
+    /// A group of roof sections registered for collar beams (TM): a pair of opposite sections
+    /// (PM) or a section alone (MM).
+    /// </summary>
+    internal abstract class JM
+    {
+        /// <returns>The facing rafter pairs of the group.</returns>
+        public abstract LM L();
+
+        /// <returns>True if the group holds the section.</returns>
+        public abstract bool Contains(RoofSection section);
+
+        /// <summary>
+        /// Adds copies of the crease's roof surfaces, taken into crease coordinates (toLocal), to
+        /// the list.
+        /// </summary>
+        public static void M(Matrix34 toLocal, RoofCrease crease, Poly3List surfaces)
+        {
+            if (crease == null || crease.CreaseReference == null)
+            {
+                return;
+            }
+            Matrix4 matrix = new Matrix4(toLocal);
+            for (int i = 0; i < crease.CreaseReference.GetSurfaceCount(); i++)
+            {
+                GarmeZoSurface copy = crease.CreaseReference.GetSurface(i).Clone() as GarmeZoSurface;
+                if (copy != null)
+                {
+                    copy.Transform(matrix);
+                    surfaces.Add(copy);
+                }
+            }
+        }
+    }
+}

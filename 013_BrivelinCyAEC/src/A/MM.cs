@@ -1,0 +1,27 @@
+using Brivelin.CyAEC.Elements.Roof;
+
+namespace A
+{
+    /// <summary>
+    /// A roof section without an opposite one: it has no facing rafters, so no collar beams.
+    /// </summary>
+    internal class MM : JM
+    {
+        private RoofSection mSection;
+
+        public MM(RoofSection section)
+        {
+            mSection = section;
+        }
+
+        public override LM L()
+        {
+            return new LM();
+        }
+
+        public override bool Contains(RoofSection section)
+        {
+            return section != null && section.Equals(mSection);
+        }
+    }
+}

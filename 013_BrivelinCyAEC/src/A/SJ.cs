@@ -1,0 +1,20 @@
+using Brivelin.CyMath;
+
+namespace A
+{
+    /// <summary>
+    /// The two end planes of a collar beam axis (its Tag): L cuts the start, M the end.
+    /// </summary>
+    internal class SJ
+    {
+        public PlanePN L;
+
+        public PlanePN M;
+
+        public SJ(PlanePN startPlane, PlanePN endPlane)
+        {
+            L = startPlane;
+            M = endPlane;
+        }
+    }
+}
