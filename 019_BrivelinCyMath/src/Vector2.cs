@@ -578,6 +578,16 @@ namespace Brivelin.CyMath
         }
 
         /// <summary>
+        /// As OnLineSegment(a, b, includeEnds), within the given tolerance.
+        /// </summary>
+        public bool OnLineSegment(Vector2 a, Vector2 b, bool includeEnds, double tolerance)
+        {
+            if (NearEqual(a, tolerance) || NearEqual(b, tolerance))
+                return includeEnds;
+            return IsPointOnLine(this, a, b, tolerance);
+        }
+
+        /// <summary>
         /// True if p lies within tol of the segment p1–p2.
         /// </summary>
         public static bool IsPointOnLine(Vector2 p, Vector2 p1, Vector2 p2, double tol)

@@ -42,7 +42,29 @@ namespace Brivelin.CyMath.Geo2D
 			/// segments apart, and a ray that reaches the segment from within its own segment
 			/// meets it within both (InsideBoth).
 			/// </summary>
-			RayAReachesSegmentB = InsideBoth
+			RayAReachesSegmentB = InsideBoth,
+			// Names of other versions for the same cases (013's wall intersection reads them).
+			/// <summary>The point lies within both segments (InsideBoth).</summary>
+			Intersection = InsideBoth, Intersect = InsideBoth, IntersectSegments = InsideBoth, ExactIntersection = InsideBoth,
+			Real = InsideBoth, CrossIntersection = InsideBoth, LinesCross = InsideBoth, LinesCrossing = InsideBoth,
+			ContainedInFirstSegment = InsideBoth, AIntersectBSegmentRange = InsideBoth, Single = InsideBoth,
+			Unlimited = InsideBoth, Normal = InsideBoth,
+			/// <summary>The point lies within the first segment only (InsideLine1).</summary>
+			ASegmentIntersectB = InsideLine1, LineBEdgeInsideA = InsideLine1,
+			/// <summary>The point lies within the second segment only (InsideLine2).</summary>
+			ContainedInSecondSegment = InsideLine2, ContainedInFirstSegmentExtended = InsideLine2, LineHit = InsideLine2,
+			BSegmentIntersectA = InsideLine2, LineAEdgeInsideB = InsideLine2, IntersectOnAny = InsideLine2, DoesNotSegment1 = InsideLine2,
+			/// <summary>The point lies on the lines' extensions only (Outside).</summary>
+			ExtendedIntersection = Outside, Virtual = Outside,
+			/// <summary>No intersection (None).</summary>
+			NoIntersection = None,
+			/// <summary>
+			/// Cases other versions tell apart and IntersectionTwoLines does not (it reports
+			/// parallel and collinear lines as no hit, and a crossing at a segment end as
+			/// InsideBoth): never returned.
+			/// </summary>
+			Parallel = 5, Colinear = 6, Overlap = 7, Overlapped = Overlap, LinePerpendicular = 8,
+			First_CrossesSecond_FirstIntersectionOnJunction = 9, First_CrossesSecond_SecondIntersectionOnJunction = 10
 		};
 
 		/// <summary>
