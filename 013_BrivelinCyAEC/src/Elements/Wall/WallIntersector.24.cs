@@ -1,0 +1,102 @@
+using System.Collections;
+using Brivelin.CyMath;
+using Brivelin.CyMath.Geo2D;
+using Brivelin.CyCore.Collections;
+using Brivelin.CyAEC.Collections;
+
+namespace Brivelin.CyAEC.Elements.Wall
+{
+	/// <summary>
+	/// The helpers the obfuscated parts of this class (and parts of other versions) call under
+	/// their own names, joined with the readable helpers that do the same work.
+	/// </summary>
+	public sealed partial class WallIntersector
+	{
+		#region Segments
+		private static void L(WallSegment previous, WallSegment next) { LinkSegments(previous, next); }
+		private static void AdjustWall(WallSegment previous, WallSegment next) { LinkSegments(previous, next); }
+		private static void HasIntersected(WallSegment previous, WallSegment next) { LinkSegments(previous, next); }
+		private static void RemoveIntersection(WallSegment previous, WallSegment next) { LinkSegments(previous, next); }
+		private static bool M(WallSegment previous, WallSegment next, Vector2 point) { return UpdateLine(previous, next, point); }
+		private static bool SplitSegment(WallSegment previous, WallSegment next, Vector2 point) { return UpdateLine(previous, next, point); }
+		private static WallSegment GetSegment(BaseWall wall, int side, bool first) { return GetTopBottomSegment(wall, side, first); }
+		private static WallSegment FindSegment(BaseWall wall, int side, Vector2 p1, Vector2 p2) { return GetSegment(wall, side, p1, p2); }
+		private static WallSegment L(BaseWall wall, int side, Line2 line) { return GetSegment(wall, side, line); }
+		private static WallSegment L(BaseWall wall, int side, Line2 line, bool insideOnly) { return GetSegment(wall, side, line, insideOnly); }
+		private static WallSegment M(BaseWall wall, int side, Line2 line, ref Vector2 point, bool getBlident) { return GetSegment(wall, side, line, ref point, getBlident); }
+		private static WallSegment CreateSegmentHead(WallSegment segment, BaseObjectCollList walls, bool startsAtEnd) { return FindNextWallSegment(segment, walls, startsAtEnd); }
+		private static void L(WallSegmentList segments) { CleanUpWallSegmentLength(segments); }
+		private static bool L(WallSegment wallLine, WallSegment otherLine, Vector2 wallDirection, Vector2 otherDirection, bool head, ref Vector2 intersection) { return ValidateCreateUnionSegments(wallLine, otherLine, wallDirection, otherDirection, head, ref intersection); }
+		private static void K(WallSegment first, WallSegment second, IntersectionLocation firstLocation, IntersectionLocation secondLocation) { UpdateIntersection(first, second, firstLocation, secondLocation); }
+
+		/// <summary>First (or last) segment of a wall side; a new corner-to-corner one, not yet in the side, when it has none.</summary>
+		private static WallSegment M(BaseWall wall, int side, bool first)
+		{
+			return GetTopBottomSegment(wall, side, first) ?? new WallSegment(wall.WallSides[side], wall.TopViewEdgesIntersected[side], wall.TopViewEdgesIntersected[(side + 1) % 4]);
+		}
+
+		/// <summary>Puts a segment made by M into its wall side, first or last.</summary>
+		private static void L(WallSegment segment, BaseWall wall, int side, bool first)
+		{
+			if (first)
+				wall.WallSides[side].Segments.Insert(0, segment);
+			else
+				wall.WallSides[side].Segments.Add(segment);
+		}
+
+		/// <summary>Links the segments of the list one after the other.</summary>
+		private static void ConnectSegments(WallSegmentList segments)
+		{
+			for (int i = 0; i + 1 < segments.Count; i++)
+				LinkSegments(segments[i], segments[i + 1]);
+		}
+		#endregion
+
+		#region Walls
+		private static bool L(BaseWall wall, int side) { return ValidateExtendedWallSide(wall, side); }
+		private static IntersectionLocation L(BaseWall wall, BaseWall other) { return GetWallIntersectionLocation(wall, other); }
+		private static IntersectionLocation HasIntersected(BaseWall wall, BaseWall other) { return GetWallIntersectionLocation(wall, other); }
+		private static IntersectionLocation L(BaseWall wall, BaseWall other, BaseObjectCollList walls, bool inRange) { return GetIntersectionLocation(wall, other, walls, inRange); }
+		private static IntersectionLocation GetIntersectionLocation(BaseWall wall, BaseWall other) { return GetIntersectionLocationW1W2(wall, other, true); }
+		private static bool L(BaseWall wall, BaseWall other, bool atStart) { return IsEndConnected(wall, other, atStart); }
+		private static IntersectionLocation abp(BaseWall wall, BaseWall other) { return DetermineLocation(wall, other); }
+		private static BaseWall L(BaseWall wall, IntersectionLocation location, BaseObjectCollList walls, BaseObjectCollList visited, bool option) { return FindNextWallByAngle(wall, location, walls, visited, option); }
+		private static void M(BaseWall wall, BaseObjectCollList walls) { AddToWallList(wall, walls); }
+		private static void AddAffectedWalls(BaseWall wall, BaseObjectCollList walls) { AddToWallList(wall, walls); }
+		private static void L(BaseWall wall, BaseObjectCollList walls) { RemoveEnclosedWalls(wall, walls); }
+		private static bool L(BaseWall wall, BaseObjectCollList walls, bool onFoil) { return SetWallIntersection(wall, walls, onFoil); }
+		private static void L(BaseWall wall, BaseObjectCollList walls, ArrayList connected) { GatherConnectedWalls(wall, walls, connected); }
+		private static void L(BaseWall wall, bool includeLayout, BaseObjectCollList walls) { UpdateInnerEdge(wall, includeLayout, walls); }
+		private static void ApplyIntersectionLengths(BaseWall wall, bool includeLayout, BaseObjectCollList walls) { UpdateInnerEdge(wall, includeLayout, walls); }
+		private static void ApplyIntersections(BaseWall wall, IntersectionLocation location, BaseObjectCollList walls) { P(wall, location, walls); }
+		private static void M(BaseWall wall, IntersectionLocation location, bool block) { AdjustWall(wall, location, block); }
+		private static void P(BaseWall wall, IntersectionLocation location, bool block) { AdjustWall(wall, location, block); }
+		private static void AdjustWall(BaseWall wall) { ConnectInnerSegments(wall, null); }
+		private static void L(BaseWall wall) { ConnectWall(wall); }
+		private static void W(BaseWall wall, BaseWall other) { UpdateWinIntersection(wall, other); }
+
+		/// <summary>Records in wall where other meets it (the stricter test first), replacing an older record.</summary>
+		internal static void UpdateWinIntersection(BaseWall wall, BaseWall other)
+		{
+			IntersectionLocation location = GetIntersectionLocationW1W2(wall, other, true);
+			if (location == IntersectionLocation.None)
+				location = GetIntersectionLocationW1W2(wall, other, false);
+			if (location == IntersectionLocation.None)
+				return;
+			wall.RemoveFromIntersectedWalls(other);
+			wall.AddToIntersectedWalls(other, location);
+		}
+		#endregion
+
+		#region Joins
+		private static bool OL(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return Intersect(wall, location, other, otherLocation); }
+		private static bool NL(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return Intersect(wall, location, other, otherLocation); }
+		private static bool IntersectBothWallBetweenLocation(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return FL(wall, location, other, otherLocation); }
+		private static bool Intersect_OneEndByOneBetween(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return VL(wall, location, other, otherLocation); }
+		private static bool EL(BaseWall wall, IntersectionLocation location, BaseWall divideWall, IntersectionLocation divideLocation) { return Intersect_WallByDivideRoomWall(wall, location, divideWall, divideLocation); }
+		private static bool Intersect_DivideRoomWall(BaseWall divideWall, IntersectionLocation divideLocation, BaseWall wall, IntersectionLocation location) { return Intersect_WallByDivideRoomWall(wall, location, divideWall, divideLocation); }
+		private static bool ZB(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return IntersectDivideWallsCrossing(wall, location, other, otherLocation); }
+		internal static bool CrossDivideWalls(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return IntersectDivideWallsCrossing(wall, location, other, otherLocation); }
+		#endregion
+	}
+}
