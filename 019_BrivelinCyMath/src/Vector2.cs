@@ -578,6 +578,14 @@ namespace Brivelin.CyMath
         }
 
         /// <summary>
+        /// True if this point lies on the segment a–b (end points included) within the tolerance.
+        /// </summary>
+        public bool OnLineSegment(Vector2 a, Vector2 b, double tolerance)
+        {
+            return OnLineSegment(a, b, true, tolerance);
+        }
+
+        /// <summary>
         /// As OnLineSegment(a, b, includeEnds), within the given tolerance.
         /// </summary>
         public bool OnLineSegment(Vector2 a, Vector2 b, bool includeEnds, double tolerance)

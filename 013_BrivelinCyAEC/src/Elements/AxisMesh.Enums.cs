@@ -74,7 +74,8 @@ namespace Brivelin.CyAEC.Elements
 		Left,
 		Front,
 		Top,
-		Bottom
+		Bottom,
+		Back = Left
 	}
 
 	public enum WallLocation

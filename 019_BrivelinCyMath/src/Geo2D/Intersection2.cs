@@ -87,7 +87,9 @@ namespace Brivelin.CyMath.Geo2D
 			/// <summary>
 			/// The second polynom is inside the first polynom.
 			/// </summary>
-			P2InsideP1 = 3
+			P2InsideP1 = 3,
+			// Names of other versions for the same relations (013's wall intersection reads them).
+			PolyRelationTypeNone = None, OverlapOut = None, Overlap = Intersection, Inside = P1InsideP2
 		}
 
 		#region Internal classes - primarily for Intersection-Tests

@@ -44,7 +44,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 		/// <summary> End </summary>
 		End,//huepfen_ende, 
 		/// <summary> Between </summary>
-		Between//huepfen_mittel 
+		Between,//huepfen_mittel 
+		NoIntersection = None
 	}
 	#endregion
 }

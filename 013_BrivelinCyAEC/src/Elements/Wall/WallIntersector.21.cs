@@ -63,7 +63,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     foreach (Elements.BaseWall baseWall in baseObjectCollList)
                     {
                         IntersectionLocation intersectionLocation2 = L(baseWall, wall);
-                        foreach (Brivelin.CyAEC.Model.IntersectionWall intersectionWall in baseWall.intersectedWalls)
+                        foreach (IntersectionWall intersectionWall in baseWall.intersectedWalls)
                         {
                             if (intersectionWall.WallGuid != ((BaseObject)wall).ObjectGuid)
                             {
@@ -361,7 +361,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
             // Iterates over a copy because AddToIntersectedWalls may change the list while it is
             // being read.
-            foreach (Brivelin.CyAEC.Model.IntersectionWall intersectionWall in new ArrayList(baseWall.intersectedWalls))
+            foreach (IntersectionWall intersectionWall in new ArrayList(baseWall.intersectedWalls))
             {
                 if (intersectionWall.Location == IntersectionLocation.Between)
                 {
@@ -372,7 +372,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                         if (GetIntersectionLocationW1W2(baseWall2, baseWall, true) != IntersectionLocation.Between)
                         {
-                            foreach (Brivelin.CyAEC.Model.IntersectionWall intersectionWall2 in baseWall2.intersectedWalls)
+                            foreach (IntersectionWall intersectionWall2 in baseWall2.intersectedWalls)
                             {
                                 if (intersectionWall2.WallGuid != ((BaseObject)baseWall).ObjectGuid)
                                 {
@@ -421,7 +421,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         {
             System.Collections.ArrayList arrayList = new System.Collections.ArrayList();
 
-            foreach (Brivelin.CyAEC.Model.IntersectionWall intersectionWall in baseWall.intersectedWalls)
+            foreach (IntersectionWall intersectionWall in baseWall.intersectedWalls)
             {
                 if (intersectionWall.Location == intersected)
                 {
@@ -438,7 +438,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
             if (1 == arrayList.Count)
             {
-                Elements.BaseWall baseWall2 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid((arrayList[0] as Brivelin.CyAEC.Model.IntersectionWall).WallGuid) as Elements.BaseWall;
+                Elements.BaseWall baseWall2 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid((arrayList[0] as IntersectionWall).WallGuid) as Elements.BaseWall;
 
                 // Walls with the same segments need no trimming.
                 if (BB(baseWall, baseWall2))
@@ -469,7 +469,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             }
             else
             {
-                foreach (Brivelin.CyAEC.Model.IntersectionWall intersectionWall in arrayList)
+                foreach (IntersectionWall intersectionWall in arrayList)
                 {
                     Elements.BaseWall baseWall2 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
 
@@ -679,7 +679,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     IntersectNewHittedWalls(w, foil, affectedWalls);
                 }
 
-                foreach (Brivelin.CyAEC.Model.IntersectionWall intersectionWall in w.intersectedWalls)
+                foreach (IntersectionWall intersectionWall in w.intersectedWalls)
                 {
                     Elements.BaseWall baseWall = ((BaseObject)w).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
                     if (null != baseWall)
@@ -695,7 +695,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                 foreach (Elements.BaseWall baseWall in affectedWalls)
                 {
-                    if (!(baseWall is Elements.Wall.DivideRoomWall))
+                    if (!(baseWall is Elements.DivideRoomWall))
                     {
                         baseWall.TopViewEdgesIntersected.Points.RemoveDuplicates(hq, false);
                         if (baseWall.TopViewEdgesIntersected.PointCount >= 4)
@@ -720,7 +720,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             }
             finally
             {
-                if (!(w is Elements.Wall.DivideRoomWall))
+                if (!(w is Elements.DivideRoomWall))
                 {
                     w.TopViewEdgesIntersected.Points.RemoveDuplicates(hq, false);
                     if (w.TopViewEdgesIntersected.PointCount >= 4)
@@ -853,7 +853,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 bool flag = fromChange;
                 bool flag2 = fromChange;
 
-                foreach (Brivelin.CyAEC.Model.IntersectionWall intersectionWall in w.intersectedWalls)
+                foreach (IntersectionWall intersectionWall in w.intersectedWalls)
                 {
                     Elements.BaseWall baseWall = ((BaseObject)foil).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
                     // The lookup may give null for a missing wall, but this loop does not check
@@ -910,7 +910,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             }
 
             // need to clear the intersects before cloning
-            foreach (Brivelin.CyAEC.Model.IntersectionWall intersectionWall in w.intersectedWalls)
+            foreach (IntersectionWall intersectionWall in w.intersectedWalls)
             {
                 Elements.BaseWall baseWall = ((BaseObject)foil).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
                 if (null != baseWall)

@@ -1,5 +1,6 @@
 using System;
 
+using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Collections;
 

@@ -1,3 +1,4 @@
+using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Collections;
 

@@ -1455,7 +1455,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						ResetWallEnds(baseWall, num);
 					}
 				}
-				Poly2Ex poly2Ex = Poly2Clipper.Clip(Poly2Clipper.OperationType.Difference, new Poly2Ex(baseWall.InnerPoly), new Poly2Ex(contour));
+				Poly2Ex poly2Ex = new Poly2Ex(Poly2Clipper.Clip(Poly2Clipper.OperationType.Difference, new Poly2Ex(baseWall.InnerPoly), new Poly2Ex(contour)));
 				if (poly2Ex == null || poly2Ex.ContourCount == 0)
 				{
 					continue;
@@ -1643,7 +1643,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				AddUnique((BaseWall)bWallColl[num2], affectedWalls);
 				AddUnique((BaseWall)bWallColl[num3], affectedWalls);
-				Poly2Ex poly2Ex = Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, new Poly2Ex(((BaseWall)bWallColl[num2]).InnerPoly), new Poly2Ex(((BaseWall)bWallColl[num3]).InnerPoly));
+				Poly2Ex poly2Ex = new Poly2Ex(Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, new Poly2Ex(((BaseWall)bWallColl[num2]).InnerPoly), new Poly2Ex(((BaseWall)bWallColl[num3]).InnerPoly)));
 				if (poly2Ex == null || poly2Ex.ContourCount == 0)
 				{
 					return;
@@ -1662,7 +1662,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			}
 			AddUnique((BaseWall)bWallColl[0], affectedWalls);
 			AddUnique((BaseWall)bWallColl[num], affectedWalls);
-			Poly2Ex poly2Ex3 = Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, new Poly2Ex(((BaseWall)bWallColl[0]).InnerPoly), new Poly2Ex(((BaseWall)bWallColl[num]).InnerPoly));
+			Poly2Ex poly2Ex3 = new Poly2Ex(Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, new Poly2Ex(((BaseWall)bWallColl[0]).InnerPoly), new Poly2Ex(((BaseWall)bWallColl[num]).InnerPoly)));
 			if (poly2Ex3 == null || poly2Ex3.ContourCount == 0)
 			{
 				return;
@@ -1739,7 +1739,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				AddUnique((BaseWall)bWallColl[num2], affectedWalls);
 				AddUnique((BaseWall)bWallColl[num3], affectedWalls);
-				Poly2Ex poly2Ex = Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, new Poly2Ex(((BaseWall)bWallColl[num2]).InnerPoly), new Poly2Ex(((BaseWall)bWallColl[num3]).InnerPoly));
+				Poly2Ex poly2Ex = new Poly2Ex(Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, new Poly2Ex(((BaseWall)bWallColl[num2]).InnerPoly), new Poly2Ex(((BaseWall)bWallColl[num3]).InnerPoly)));
 				if (poly2Ex == null || poly2Ex.ContourCount == 0)
 				{
 					return;
@@ -1758,7 +1758,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			}
 			AddUnique((BaseWall)bWallColl[0], affectedWalls);
 			AddUnique((BaseWall)bWallColl[num], affectedWalls);
-			Poly2Ex poly2Ex3 = Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, new Poly2Ex(((BaseWall)bWallColl[0]).InnerPoly), new Poly2Ex(((BaseWall)bWallColl[num]).InnerPoly));
+			Poly2Ex poly2Ex3 = new Poly2Ex(Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, new Poly2Ex(((BaseWall)bWallColl[0]).InnerPoly), new Poly2Ex(((BaseWall)bWallColl[num]).InnerPoly)));
 			if (poly2Ex3 == null || poly2Ex3.ContourCount == 0)
 			{
 				return;
