@@ -2,13 +2,11 @@ using System;
 using System.Collections.Generic;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore;
-using Brivelin.CyCore.IO;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Elements.Openings;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyAEC.Elements.Floor;
 using Brivelin.CyNcStruct;
-using Brivelin.CyNcStruct.Util;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyMath;
 using Brivelin.CyCore.Settings;
@@ -16,17 +14,10 @@ using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.PrilaZo;
 using GarmeZo;
 
-using Brivelin.AECPlus.NcStruct.NcObjects;
-using Brivelin.AECPlus.Styles;
-using Brivelin.AECPlus.NC;
 using Brivelin.AECPlus.NcStruct;
-using Brivelin.AECPlus.Elements.Wall;
 using Brivelin.AECPlus.Elements.Common;
 using Brivelin.AECPlus.Elements.Beams;
-using Brivelin.AECPlus.Elements.Single;
-using Brivelin.AECPlus.Elements.Floor;
 using Brivelin.AECPlus.Elements.Roof;
-using Brivelin.AECPlus.Styles.BaseStyle;
 using Brivelin.AECPlus.NcStruct.CAM.Drilling;
 using Brivelin.AECPlus.NcStruct.CAM.Birdmouths;
 
@@ -73,7 +64,7 @@ namespace Brivelin.AECPlus.BatiRoof
    
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
    }
   }
   //---------------------------------------------------------------------------
@@ -113,7 +104,7 @@ namespace Brivelin.AECPlus.BatiRoof
    }
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
    }
   }
   //---------------------------------------------------------------------------
@@ -232,7 +223,7 @@ namespace Brivelin.AECPlus.BatiRoof
     ia.Add(beam);
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
    }
   }
   //---------------------------------------------------------------------------
@@ -297,7 +288,7 @@ namespace Brivelin.AECPlus.BatiRoof
    return true;
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
     return false;
    }
   }
@@ -375,7 +366,7 @@ namespace Brivelin.AECPlus.BatiRoof
    AECEvents.FireOnPlaceCnc(this, eventAndPara);
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
    }
   }
   //---------------------------------------------------------------------------
@@ -418,7 +409,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
    }
   }
   //---------------------------------------------------------------------------
@@ -512,7 +503,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
     return false;
    }
   }
@@ -585,7 +576,7 @@ namespace Brivelin.AECPlus.BatiRoof
    return true;
    } catch (Exception ex) 
    {
-    Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+    Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
     return false;
    }
   }

@@ -9,17 +9,13 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Shapes;
 using Brivelin.CyCore.Tools;
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Commands;
 using Brivelin.MeltaBex;
-using Brivelin.MeltaBex.GeoWriter;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CySolid;
 using Brivelin.CyNcStruct;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Nci;
 
 using Brivelin.AECPlus.Elements.Roof;
 
@@ -287,7 +283,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawEdgeAndPlumbEdge()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
 
@@ -718,7 +714,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawPrimitivesInto3DFaces()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
 
@@ -855,7 +851,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawPrimitivesIntoLine3WithTag()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
 
@@ -1022,7 +1018,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawSurfaceUnderCursor()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
                 visuObjHitPoint.ClearGeometry();
             }
         }
@@ -1077,7 +1073,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawEdgeAndPlumbEdge()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
         /// <summary>
@@ -1178,7 +1174,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(null, "CursorMulti3D.SurfaceUnderCursor()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
                 return null;
             }
         }
@@ -1242,7 +1238,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawEdgeAndPlumbEdge()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
 
@@ -1322,7 +1318,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawEdgeAndParaEdge()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
 
@@ -1412,7 +1408,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawEdgeAndPlumbEdge()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
 
@@ -1540,7 +1536,7 @@ namespace Brivelin.AECPlus.Tools
             catch (Exception e)
             {
                 Logging.Log(this, "CursorMulti3D.DrawPrimitivesIntoPolyline()",
-                    e, LoggingType.Exception);
+                    e, LoggingType.ExceptionCaught);
             }
         }
 

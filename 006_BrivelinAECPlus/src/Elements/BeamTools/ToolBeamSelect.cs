@@ -6,8 +6,6 @@ using Brivelin.AECPlus.Tools;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Geometry;
-using Brivelin.CyCore.Groups;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
@@ -59,7 +57,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 				if(this.MultiSelect)
 				{
 					this.ShiftSelectionActive=true;
-					return Tool.Result.InWork;
+					return Tool.Result.GoOn;
 				}
 			}
 			return base.OnKeyDown (sender, e, viewMap);
@@ -80,7 +78,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 				this.menu=contextMenu;
 				this.FillMenu();
 			}
-			return Tool.Result.InWork;
+			return Tool.Result.GoOn;
 		}
 
 
@@ -166,7 +164,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 				}
 				this.AddSelectedObject(this.ShiftSelectionActive,beam);
 			}
-			return Tool.Result.InWork;
+			return Tool.Result.GoOn;
 		}
 
 		/// <summary>

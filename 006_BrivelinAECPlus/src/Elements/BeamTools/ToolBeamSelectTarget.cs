@@ -4,7 +4,6 @@ using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Groups;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
@@ -77,7 +76,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 				beam.Bough.Tag=point.Clone() as Vector3;
 				AddSelectedObject(this.ShiftSelectionActive,beam);
 			}
-			return Tool.Result.InWork;
+			return Tool.Result.GoOn;
 		}
 	}
 }

@@ -7,43 +7,23 @@ using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.UndoRedo;
-using Brivelin.CyCore.ViewInterface;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
-using Brivelin.CySolid.Elements;
-using Brivelin.CySolid.Elements.Generate;
-using Brivelin.CySolid.Elements.Display;
 using Brivelin.CyGUI.Base;
-using Brivelin.CySolid.CSG;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyNcStruct.Finisher;
-using Brivelin.CyNcStruct.RfBase;
-using Brivelin.CySolid.Visu;
-using Brivelin.CyNcStruct.GeoTrans.Cfg;
-using Brivelin.CySolid.Visu.ViewMap;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Roof;
-using Brivelin.CyAEC.Elements.Continuous;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Materials;
-using Brivelin.CyAEC.Metrics.Calculation;
-using Brivelin.CyAEC.EnumTypes;
 using Brivelin.AECPlus.Tools;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.Roof;
 using Brivelin.AECPlus.Elements.Common;
-using Brivelin.AECPlus.Elements.Tree;
-using Brivelin.AECPlus.Elements.Annotation;
-using Brivelin.AECPlus.Elements.Staircase;
-using Brivelin.AECPlus.Elements.Slab;
-using Brivelin.AECPlus.Elements.Wall;
-using Brivelin.AECPlus.Elements.Opening;
 using Brivelin.AECPlus.BatiRoof;
-using Brivelin.CyBatiRoofDraw;
 
 using Brivelin.PrilaZo;
 using A;
@@ -460,8 +440,8 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                         var rayResult = staticalStructure.L( bCrease, clist, acList, rayIntersectArray );
                         foreach ( RayXYZ ray in rayResult.Rays )
                         {
-                            XL rafterTag = ray.Tag as XL;
-                            BaseNcBeamProperties xlProps = new BaseNcBeamProperties( rafterTag.L.BeamProperties, rafterTag.hh );
+                            RafterPlacement rafterTag = ray.Tag as RafterPlacement;
+                            BaseNcBeamProperties xlProps = new BaseNcBeamProperties( rafterTag.Rafter.BeamProperties, rafterTag.Node );
                             BeamRafter beamrafter = bCrease.T( document, xlProps );
                             beamrafter.Document = Document;
                             beamrafter.ConstructSolidGeometry();
@@ -472,8 +452,8 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                         {
                             foreach ( RayXYZ ray in rayIntersectArray.Rays )
                             {
-                                IL jointTag = ray.Tag as IL;
-                                BaseNcBeamProperties xlProps = new BaseNcBeamProperties( BeamTrimmerJoint.YL( jointTag.L, jointTag.hq ), jointTag.hh );
+                                TrimmerPlacement jointTag = ray.Tag as TrimmerPlacement;
+                                BaseNcBeamProperties xlProps = new BaseNcBeamProperties( BeamTrimmerJoint.GetDefaultProperties( jointTag.Element, jointTag.Location ), jointTag.Node );
                                 BeamTrimmerJoint bjoint = new BeamTrimmerJoint( document, xlProps );
                                 bjoint.Document = Document;
                                 bjoint.ConstructSolidGeometry();
@@ -596,7 +576,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                     }
                     ResetTool();
                 }
-                return Tool.Result.Continue;
+                return Tool.Result.GoOn;
             }
             catch (Exception e)
             {

@@ -5,26 +5,19 @@ using System.Windows.Forms;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Controls;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Guides;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyMath.GeoMath;
-using Brivelin.CyMath.Scanlines;
 using Brivelin.PrilaZo;
 using Brivelin.CyNcStruct;
-using Brivelin.CyGui;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Elements.Structures;
 using Brivelin.AECPlus.Elements.Roof;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.BeamTools;
-using Brivelin.AECPlus.Elements.Extensions;
 using Brivelin.AECPlus.Tools;
-using Brivelin.AECPlus.Elements.Extensions.Gables.Setbacks;
 
 using Cursor = Brivelin.CyCore.Cursors.Cursor;
 using Application = Brivelin.CyCore.Application;
@@ -217,7 +210,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
         PlanePN ppn = SnapPlanePN(out obj);
 
         if (ppn == null)
-          return Result.nothing;
+          return Result.GoOn;
 
         if (obj is Line3)
         {
@@ -238,10 +231,10 @@ namespace Brivelin.AECPlus.Elements.BeamTools
           if (tl3 != null)
             ppn.Point.Tag = tl3;
           else
-            return Result.nothing;
+            return Result.GoOn;
         }
         else
-          return Result.nothing;
+          return Result.GoOn;
 
         // The tag keeps the picked object with the plane, so SetCursorItems can copy it onto the
         // triangles.
@@ -251,7 +244,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
       catch (Exception e)
       {
         Logging.Log(this, e.StackTrace, LoggingType.Debug);
-        return Result.nothing;
+        return Result.GoOn;
       }
     }
 

@@ -9,11 +9,9 @@ using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
-using Brivelin.CyCore.CsgNew;
-using Brivelin.CyCore.Snapping.Snappers;
 using Brivelin.PrilaZo;
-using DortaRo.Elements;
-using DortaRo.Elements.BarElements;
+using global::DortaRo.Elements;
+using global::DortaRo.Elements.BarElements;
 
 namespace DortaRo.Common.Tools
 {
@@ -580,7 +578,7 @@ namespace DortaRo.Common.Tools
         public override Result OnMouseLeave(object sender, EventArgs e, IViewMapGeo viewMap)
         {
             // Leaving the view with the mouse never ends or changes the tool.
-            return Result.None;
+            return Result.GoOn;
         }
 
         /// <summary>
@@ -595,7 +593,7 @@ namespace DortaRo.Common.Tools
         {
             // All views are redrawn before the base handles the release, so the redraw happens
             // even if the base ends the tool.
-            this.UpdateAllViews(ViewUpdateReason.JustRedraw);
+            this.UpdateAllViews(ViewUpdateReason.InvalidateView);
             return base.OnMouseUp(sender, e, viewMap, contextMenu);
         }
 
@@ -604,7 +602,7 @@ namespace DortaRo.Common.Tools
             // The tool reports itself as its result, so the caller can read state from the
             // finished tool.
             this.ResultingObject = this;
-            return Result.Finish;
+            return Result.Done;
         }
     }
 
@@ -613,10 +611,10 @@ namespace DortaRo.Common.Tools
     /// This tool expects the first point to choose a reference plane, the next to set the
     /// rectangle's first corner, and a later one to set the opposite corner.
     /// </summary>
-    public class CadToolRectOnPlane : DortaRo.Common.Tools.CadTool3dUniversal
+    public class CadToolRectOnPlane : global::DortaRo.Common.Tools.CadTool3dUniversal
     {
         public CadToolRectOnPlane(Document doc, Brivelin.CyCore.BFoil foil, string undoText, Brivelin.CyCore.Cursors.Cursor cursor):
-            base(doc, foil, undoText, cursor, Tool.ExclusiveMode.NonExclusive, ToolPolygon.PolyType.Polyline)
+            base(doc, foil, undoText, cursor, Tool.ExclusiveMode.Nestable, ToolPolygon.PolyType.Open)
         {
             this.restrictToWorkingPlane = false;
             this.referencePlane = null;
@@ -652,10 +650,10 @@ namespace DortaRo.Common.Tools
                     P2 = new Vector3(this.targetPoint);
                     // Once the second corner is set, Continue is returned, which is where this
                     // tool's handling of the rectangle ends.
-                    return Result.Continue;
+                    return Result.GoOn;
                 }
             }
-            return Result.None;
+            return Result.GoOn;
         }
 
         public override void SetStatusbarText()

@@ -6,12 +6,13 @@ using Brivelin.CyCore.Tools;
 using Brivelin.CyAEC;
 using Brivelin.CyNcStruct;
 using Brivelin.CyMath;
-using Brivelin.CyMath.Display;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI;
 using DortaRo.Common.Tools;
-using DortaRo.Common.Dialogs;
 using DortaRo.Elements.BarElements;
+using Brivelin.CyAEC.Elements;
+using Application = Brivelin.CyCore.Application;
+using Cursor = Brivelin.CyCore.Cursors.Cursor;
 
 namespace DortaRo.Elements.BarTools
 {
@@ -42,8 +43,8 @@ namespace DortaRo.Elements.BarTools
 		/// </summary>
 		public override void Menu_CancelClick(object sender, EventArgs e)
 		{
-			UpdateAllViews(ViewUpdateReason.cursor);
-			document.ToolStack.Pop(Result.aborted);
+			UpdateAllViews(ViewUpdateReason.DrawCursor);
+			document.ToolStack.Pop(Result.Abort);
 		}
 
 		#region SetTargetPoint
@@ -91,10 +92,10 @@ namespace DortaRo.Elements.BarTools
 				// The collected points are cleared so the next click starts a new bar.
 				this.Poly.Points.Clear();
 
-				return Result.success;
+				return Result.GoOn;
 			}
 
-			return Result.success;
+			return Result.GoOn;
 		} 
 		#endregion
 

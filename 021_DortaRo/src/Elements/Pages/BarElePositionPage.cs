@@ -11,17 +11,11 @@ using Brivelin.CyMath;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
-using Brivelin.MeltaBex.Interface;
 using Brivelin.MeltaBex.Geometry;
-using Brivelin.MeltaBex.Base;
 using Brivelin.PrilaZo;
-using Brivelin.CyGUI.RenderView;
 
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Rooms;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Elements.Base;
-using Brivelin.CyAEC.Elements.StandardBuildingElements;
 using Brivelin.AECPlus;
 using DortaRo.Elements.BarElements;
 using DortaRo.Elements.BarTools;
@@ -149,7 +143,7 @@ namespace DortaRo.Elements.Pages
                 preInitText = resources.GetString("$this.Text");
                 return;
             }
-            InitializePage();
+            InitializeComponent();
         }
 
         // Overrides
@@ -221,9 +215,9 @@ namespace DortaRo.Elements.Pages
             // Re-entrancy guard: setting control values below raises change events that call back
             // into this method.
             if (this.updatingDialogData)
-                return UpdateDialogDataResult.Nothing;
+                return UpdateDialogDataResult.NoOperation;
             if (!(Data is BarNcBaseProperties))
-                return UpdateDialogDataResult.FailedNoData;
+                return UpdateDialogDataResult.DataTypeInvalid;
 
             UpdateDialogDataResult result;
             if (!updateDialogData)
@@ -262,7 +256,7 @@ namespace DortaRo.Elements.Pages
                     else
                         this.numericEditor1.Value = lastSuppHeight;
                 }
-                result = UpdateDialogDataResult.Success;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -289,9 +283,9 @@ namespace DortaRo.Elements.Pages
                 }
                 catch (Exception ex)
                 {
-                    Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+                    Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
                 }
-                result = UpdateDialogDataResult.UpdateSucceeded;
+                result = UpdateDialogDataResult.DataValidated;
             }
 
             this.updatingDialogData = false;
@@ -386,7 +380,7 @@ namespace DortaRo.Elements.Pages
             this.numericEditor1.MinValue = -1000;
             this.numericEditor1.Name = "numericEditor1";
             this.numericEditor1.Value = 1;
-            this.numericEditor1.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Distance;
+            this.numericEditor1.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // ultraGroupBox1
             // 
