@@ -6,7 +6,7 @@ namespace Brivelin.CyCore
    /// </summary>
 
    [System.Flags]
-   public enum ViewManEnableToggleFlags : ushort
+   public enum ViewManEnableToggleFlags : uint
    {
       /// <summary>
       /// Flags stored in a ushort: 1 is WaitCursor and 2 is AccumulateUpdates, and they can be
@@ -16,7 +16,29 @@ namespace Brivelin.CyCore
       AccumulateUpdates = 2,
       Selection = 4,
       Snap = 8,
-      enable = 16
+      enable = 16,
+      // names of other versions the 013 files use: same-meaning values, the rest added at the end.
+      AecElementFlattening = 0x20,
+      AlsoDisableBuiltInFlaggedViewMans = 0x40,
+      ElementsDependentUpon = 0x80,
+      ExcludeNavigation = 0x100,
+      FRAME = 0x200,
+      IncludeOpen = 0x400,
+      NearAndFarClipping = 0x800,
+      NoModifications = 0x1000,
+      OnlyNotInvisibleViewMans = 0x2000,
+      PlanOnly = 0x4000,
+      Simple = 0x8000,
+      UpdateBaseObjectViews = 0x10000,
+      UseSnapshot = 0x20000,
+      Visualize = 0x40000,
+      All = 0xFFFFFFFF,
+      NoUpdateView = AccumulateUpdates,
+      None = 0,
+      Rebuild = UpdateBaseObjectViews,
+      RenderUpdate = Visualize,
+      RepresentationsOnly = PlanOnly,
+      Visualization = Visualize
    }
 
 }
