@@ -16,6 +16,8 @@ namespace Brivelin.CyCore
       Resize             = 1,
       AddPoints          = 2,
       RemovePoints       = 4,
+      // names of other versions the 013 files use: same-meaning values, the rest added at the end.
+      Exchange = 0x8
 
    }
  

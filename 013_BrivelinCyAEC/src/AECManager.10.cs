@@ -479,7 +479,7 @@ namespace Brivelin.CyAEC
           {
           // A normal removal only suspends wall and room clipping. The returned flag is kept in v
           // so that the after-handler re-enables clipping only if this call actually disabled it.
-          if (e.Type == RemoveObjectsEventArgs.RemoveType.Normal)
+          if (e.Type == RemoveObjectsEventArgs.RemoveType.Default)
             {
             AECManager.v = AECManager.DisableWallsAndRoomClipping();
             return;
@@ -496,7 +496,7 @@ namespace Brivelin.CyAEC
           {
           try
             {
-            if (e.Type == RemoveObjectsEventArgs.RemoveType.Normal)
+            if (e.Type == RemoveObjectsEventArgs.RemoveType.Default)
               {
               if (AECManager.v)
                 {
@@ -594,7 +594,7 @@ namespace Brivelin.CyAEC
         /// </summary>
         private static void OnBeforeInsertObjects(object sender, Brivelin.CyCore.InsertObjectsEventArgs e)
           {
-          if (e.EventType == Brivelin.CyCore.InsertObjectsEventArgs.InsertType.Normal)
+          if (e.EventType == Brivelin.CyCore.InsertObjectsEventArgs.InsertType.Insert)
             {
             AECManager.v = AECManager.DisableWallsAndRoomClipping();
             return;
@@ -611,7 +611,7 @@ namespace Brivelin.CyAEC
           {
           try
             {
-            if (e.EventType == Brivelin.CyCore.InsertObjectsEventArgs.InsertType.Normal)
+            if (e.EventType == Brivelin.CyCore.InsertObjectsEventArgs.InsertType.Insert)
               {
               if (AECManager.v)
                 {

@@ -557,7 +557,7 @@ namespace Brivelin.CyAEC
 				return this.workingPlane.PlanePoint.z;
 			}
 
-			return this.story.LevelAtPos( pos, bottom ? StoryLevelType.Floor : StoryLevelType.Ceiling, false );
+			return this.story.LevelAtPos( pos, bottom ? StoryLevelType.FinishedFloor : StoryLevelType.FinishedCeiling, false );
 		}
 
 		/// <summary>

@@ -131,7 +131,7 @@ namespace Brivelin.CyAEC
             this.m_edtLevel.MinValue = -10000;
             this.m_edtLevel.Name = "m_edtLevel";
             this.m_edtLevel.Value = 1;
-            this.m_edtLevel.ValueType = Brivelin.CyGUI.Controls.NumericValueType.LengthMeter;
+            this.m_edtLevel.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // m_captionLevel
             // 

@@ -1046,17 +1046,17 @@ namespace Brivelin.CyAEC
                 // heights below are doubles in meters.
                 this.roofSurfaceLineProps.Width= 0.18f;
                 this.roofSurfaceLineProps.LineColor= Color.Black;
-                this.roofSurfaceLineProps.LineStyle= LineStyle.Polyline;
+                this.roofSurfaceLineProps.LineStyle= LineStyle.Solid;
                 this.roofSurfaceLineProps.PenStyle= PenStyle.Solid;
                 this.roofSurfaceFillProps= new FillProperties();
-                this.roofSurfaceFillProps.FillStyle= FillStyle.NonTransparent;
+                this.roofSurfaceFillProps.FillStyle= FillStyle.Solid;
                 this.roofSurfaceFillProps.BackColor= Color.WhiteSmoke;
                 this.roofSurfaceFillProps.FillColor= Color.WhiteSmoke;
                 this.withLinesInRoofPitch= false;
                 this.lineInRoofPitchProps= new LineProperties();
                 this.lineInRoofPitchProps.Width= 0.13f;
                 this.lineInRoofPitchProps.LineColor= Color.Black;
-                this.lineInRoofPitchProps.LineStyle= LineStyle.Polyline;
+                this.lineInRoofPitchProps.LineStyle= LineStyle.Solid;
                 this.lineInRoofPitchProps.PenStyle= PenStyle.Solid;
                 // This gives a spacing of 0.20 m between roof pitch lines, so a 2 m roof pitch
                 // gets about 10 lines.
@@ -1069,20 +1069,20 @@ namespace Brivelin.CyAEC
                 this.roofEdgesAboutCutLineProps= new LineProperties();
                 this.roofEdgesAboutCutLineProps.Width= 0.18f;
                 this.roofEdgesAboutCutLineProps.LineColor= Color.Black;
-                this.roofEdgesAboutCutLineProps.LineStyle= LineStyle.Polyline;
+                this.roofEdgesAboutCutLineProps.LineStyle= LineStyle.Solid;
                 // The edges above the cut, the walls under the roof and the contour lines default
                 // to the Hidden pen style, while the roof surface lines are Solid.
-                this.roofEdgesAboutCutLineProps.PenStyle= PenStyle.Hidden;
+                this.roofEdgesAboutCutLineProps.PenStyle= PenStyle.Dash;
                 this.wallsUnderRoofDraw= false;
                 this.wallsUnderRoofLineProps= new LineProperties();
                 this.wallsUnderRoofLineProps.Width= 0.18f;
                 this.wallsUnderRoofLineProps.LineColor= Color.Black;
-                this.wallsUnderRoofLineProps.LineStyle= LineStyle.Polyline;
-                this.wallsUnderRoofLineProps.PenStyle= PenStyle.Hidden;
+                this.wallsUnderRoofLineProps.LineStyle= LineStyle.Solid;
+                this.wallsUnderRoofLineProps.PenStyle= PenStyle.Dash;
                 this.wallsUnderRoofFillProps= new FillProperties();
                 this.wallsUnderRoofFillProps.BackColor= Color.Gray;
                 this.wallsUnderRoofFillProps.FillColor= Color.Gray;
-                this.wallsUnderRoofFillProps.FillStyle= FillStyle.NonTransparent;
+                this.wallsUnderRoofFillProps.FillStyle= FillStyle.Solid;
                 this.roofIsobaricDraw= false;
                 // The two contour lines default to 1.0 m and 2.0 m. These values are not ordered
                 // or checked against each other anywhere in this class.
@@ -1091,13 +1091,13 @@ namespace Brivelin.CyAEC
                 this.roofIsobaricLineProps1= new LineProperties();
                 this.roofIsobaricLineProps1.Width= 0.25f;
                 this.roofIsobaricLineProps1.LineColor= Color.Black;
-                this.roofIsobaricLineProps1.LineStyle= LineStyle.Polyline;
-                this.roofIsobaricLineProps1.PenStyle= PenStyle.Hidden;
+                this.roofIsobaricLineProps1.LineStyle= LineStyle.Solid;
+                this.roofIsobaricLineProps1.PenStyle= PenStyle.Dash;
                 this.roofIsobaricLineProps2= new LineProperties();
                 this.roofIsobaricLineProps2.Width= 0.25f;
                 this.roofIsobaricLineProps2.LineColor= Color.Black;
-                this.roofIsobaricLineProps2.LineStyle= LineStyle.Polyline;
-                this.roofIsobaricLineProps2.PenStyle= PenStyle.Hidden;
+                this.roofIsobaricLineProps2.LineStyle= LineStyle.Solid;
+                this.roofIsobaricLineProps2.PenStyle= PenStyle.Dash;
             }
             catch (Exception ex)
             {
@@ -1119,13 +1119,13 @@ namespace Brivelin.CyAEC
                 this.stairVisibleEdgesLineProps= new LineProperties();
                 this.stairVisibleEdgesLineProps.Width= 0.18f;
                 this.stairVisibleEdgesLineProps.LineColor= Color.Black;
-                this.stairVisibleEdgesLineProps.LineStyle= LineStyle.Polyline;
+                this.stairVisibleEdgesLineProps.LineStyle= LineStyle.Solid;
                 this.stairVisibleEdgesLineProps.PenStyle= PenStyle.Solid;
                 this.stairInvisibleEdgesLineProps= new LineProperties();
                 this.stairInvisibleEdgesLineProps.Width= 0.18f;
                 this.stairInvisibleEdgesLineProps.LineColor= Color.Black;
-                this.stairInvisibleEdgesLineProps.LineStyle= LineStyle.Polyline;
-                this.stairInvisibleEdgesLineProps.PenStyle= PenStyle.Hidden;
+                this.stairInvisibleEdgesLineProps.LineStyle= LineStyle.Solid;
+                this.stairInvisibleEdgesLineProps.PenStyle= PenStyle.Dash;
                 // The cut line of the stair is moved forward by 0.10 m by default.
                 this.stairCutDistance= 0.10;
                 this.stairCutHeight= 1.5;
@@ -1135,7 +1135,7 @@ namespace Brivelin.CyAEC
                 this.stairWalkinglineVisibleLineProps= new LineProperties();
                 this.stairWalkinglineVisibleLineProps.Width= 0.18f;
                 this.stairWalkinglineVisibleLineProps.LineColor= Color.Black;
-                this.stairWalkinglineVisibleLineProps.LineStyle= LineStyle.Polyline;
+                this.stairWalkinglineVisibleLineProps.LineStyle= LineStyle.Solid;
                 this.stairWalkinglineVisibleLineProps.PenStyle= PenStyle.Solid;
                 // The arrow at the walking line defaults to 0.50 m by 0.50 m.
                 this.stairArrowWidth= 0.50;
@@ -1143,7 +1143,7 @@ namespace Brivelin.CyAEC
                 this.stairArrowFillProps= new FillProperties();
                 // The arrow fill is non-transparent white, so it hides what lies beneath the
                 // arrow.
-                this.stairArrowFillProps.FillStyle= FillStyle.NonTransparent;
+                this.stairArrowFillProps.FillStyle= FillStyle.Solid;
                 this.stairArrowFillProps.FillColor= Color.White;
                 this.stairArrowFillProps.BackColor= Color.White;
             }

@@ -18,7 +18,9 @@ namespace Brivelin.CyMath {
 			Y = YAxis,
 			Z = ZAxis,
 			XY = ZAxis + 1,
-			Vector
+			Vector,
+			// names of other versions the 013 files use: same-meaning values, the rest added at the end.
+			AxisXZ
 		};
 
 		/// <summary>
@@ -66,7 +68,9 @@ namespace Brivelin.CyMath {
 			None = 0,
 			CounterClockwise = 1,
 			Positive = CounterClockwise,
-			WindingOdd = 2
+			WindingOdd = 2,
+			// names of other versions the 013 files use: same-meaning values, the rest added at the end.
+			NegPositive
 		}
 
 		/// <summary>

@@ -22,6 +22,11 @@ namespace Brivelin.CyGUI.Base
         TitleBar           = 0x800,
         ShowInitially      = 0x1000,
         AutoInitialize     = 0x2000,
-        IsNonModalDialog   = 0x4000
+        IsNonModalDialog   = 0x4000,
+        // names of other versions the 013 files use: same-meaning values, the rest added at the end.
+        CloseOnClose = 0x8000,
+        CloseOnEsc = 0x10000,
+        FinishOnCancel = 0x20000,
+        FinishOnOK = 0x40000
     };
 }

@@ -17,6 +17,8 @@ namespace Brivelin.CyGUI.Controls
         Ratio,
         Area,
         Volume,   
-        CustomHatchDistance
+        CustomHatchDistance,
+        // names of other versions the 013 files use: same-meaning values, the rest added at the end.
+        InputUnitsOnly
 	}
 }

@@ -41,7 +41,12 @@ namespace Brivelin.CyCore.UndoRedo
 			Rotated,
 			Mirrored,
 			Transformed,
-			Resized
+			Resized,
+			// names of other versions the 013 files use: same-meaning values, the rest added at the end.
+			Model,
+			RebuildUndo,
+			RedoGroup,
+			UndoGroup
 		}
 		#endregion //UndoType
 

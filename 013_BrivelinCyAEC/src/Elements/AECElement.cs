@@ -1303,7 +1303,7 @@ namespace Brivelin.CyAEC.Elements
 				// whole tree is captured.
 				if (treeDelegates.delegateAddUndoEntry != null)
 				{
-					Tree.AddUndoEntry(UndoMode.CreateItem, UndoManager.UndoType.Modify);
+					Tree.AddUndoEntry(UndoMode.CreateItem, UndoManager.UndoType.Changed);
 				}
 				else
 				{
@@ -2182,7 +2182,7 @@ namespace Brivelin.CyAEC.Elements
 			bool lockElement = Document.DisableAllViewMans(ViewManEnableToggleFlags.AecElementFlattening);
 			try
 			{
-				treeElement.Tree.AddUndoEntry(undoMode, UndoManager.UndoType.Remove);
+				treeElement.Tree.AddUndoEntry(undoMode, UndoManager.UndoType.Deleted);
 				AECElement parentElement = null;
 				AECElement rebuildElement = null;
 				if (treeElement.IsTreeElement)
@@ -2267,7 +2267,7 @@ namespace Brivelin.CyAEC.Elements
 			bool lockElement = Document.DisableAllViewMans(ViewManEnableToggleFlags.AecElementFlattening);
 			try
 			{
-				treeElement.Tree.AddUndoEntry(undoMode, UndoManager.UndoType.Insert);
+				treeElement.Tree.AddUndoEntry(undoMode, UndoManager.UndoType.Inserted);
 				BFoil treeFoil = treeElement.Foil;
 				if (treeFoil == null)
 				{
@@ -2307,7 +2307,7 @@ namespace Brivelin.CyAEC.Elements
 			try
 			{
 				treeElement.InitDelegates(TreeMutationReason.Changed);
-				treeElement.Tree.AddUndoEntry(undoMode, UndoManager.UndoType.Modify);
+				treeElement.Tree.AddUndoEntry(undoMode, UndoManager.UndoType.Changed);
 				BFoil treeFoil = treeElement.Foil;
 				if (treeFoil == null)
 				{

@@ -101,7 +101,7 @@ namespace Brivelin.CyAEC.Elements
             contour = new Poly2(poly);
             // Clockwise winding is forced here; solid construction later switches a 3D copy to
             // counter-clockwise for sweeping.
-            contour.Winding = Util.WindingRule.ClockWise;
+            contour.Winding = Util.WindingRule.Clockwise;
             contour.RemoveUnnecessaryPoints();
 
             contour3D = new Poly3(contour, translate.z);
@@ -148,12 +148,12 @@ namespace Brivelin.CyAEC.Elements
                 contour.Points.Add(new Vector2(size, -size));
                 contour.Points.Add(new Vector2(size, size));
                 contour.Points.Add(new Vector2(-size, size));
-                contour.Winding = Util.WindingRule.ClockWise;
+                contour.Winding = Util.WindingRule.Clockwise;
             }
             else
             {
                 contour = poly;
-                contour.Winding = Util.WindingRule.ClockWise;
+                contour.Winding = Util.WindingRule.Clockwise;
                 // The given polygon is moved so its first point lands on the origin; this changes
                 // the caller's instance, since it is not copied.
                 contour.Translate(-poly.Points[0].x, -poly.Points[0].y);
@@ -428,7 +428,7 @@ namespace Brivelin.CyAEC.Elements
             if (Automatic)
                 return false;
 
-            if ((modification & (ResizeModifications.ResizeX | ResizeModifications.ResizeY)) != 0)
+            if ((modification & (ResizeModifications.Resize | ResizeModifications.Resize)) != 0)
                 return false;
             
             return true;
@@ -509,7 +509,7 @@ namespace Brivelin.CyAEC.Elements
             // downward by its width, so layer 0 is the top layer. Example: origin 2.60, thickness
             // 0.20 and layers 0.05 and 0.15 give 2.80 to 2.75 and 2.75 to 2.60.
             Poly3 poly = new Poly3(contour, transformation.Matrix.Origin.z);
-            poly.Winding = Util.WindingRule.CommonCounterClockWise;
+            poly.Winding = Util.WindingRule.CounterClockwise;
 
             Vector3 extent = new Vector3(0, 0, Thickness);
             poly.Translate(extent);

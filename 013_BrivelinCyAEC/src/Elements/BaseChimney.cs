@@ -738,7 +738,7 @@ namespace Brivelin.CyAEC.Elements
 
         public bool CanDoModification(ResizeModifications modification)
         {
-            if (FlagSet.AnyFlagsSet(modification, ResizeModifications.Exchange | ResizeModifications.Distort))
+            if (FlagSet.AnyFlagsSet(modification, ResizeModifications.Exchange | ResizeModifications.Resize))
                 return false;
 
             return true;

@@ -371,7 +371,7 @@ namespace Brivelin.CyAEC.Elements
 			{
                 // The loaded model is hinged on one side; it is mirrored when the chosen hinge
                 // side differs from the side the contour says the file was built for.
-                if ((!doorProps.LeftHinge && ElementContour.ElementType == BaseOpeningObject.OpeningObjectType.SingleLeaf) || (doorProps.LeftHinge && ElementContour.ElementType == BaseOpeningObject.OpeningObjectType.SingleLeafRightHinge))
+                if ((!doorProps.LeftHinge && ElementContour.ElementType == BaseOpeningObject.OpeningObjectType.SingleLeafLeftHinge) || (doorProps.LeftHinge && ElementContour.ElementType == BaseOpeningObject.OpeningObjectType.SingleLeafRightHinge))
                 {
 					mirrorOpeningSolid = true;
 				}

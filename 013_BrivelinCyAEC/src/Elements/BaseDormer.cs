@@ -184,7 +184,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			catch (Exception e)
 			{
-				Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION_VERBOSE);
+				Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
 				return false;
 			}
 		}
@@ -782,7 +782,7 @@ namespace Brivelin.CyAEC.Elements
 			newWall.WallSides[2].Segments[0].SetInnerMat( newWall.Props.Materials[2] as AECMaterial);
 			
 			if (insert)
-                this.Document.Insert(newWall, foil, Document.UndoMode.ADD_UNDOITEM);
+                this.Document.Insert(newWall, foil, Document.UndoMode.CreateItem);
 
 			return newWall;
 		}

@@ -98,7 +98,7 @@ namespace Brivelin.CyAEC.Elements
 			this.Contour.CopyValuesFrom(contour);
             // The geometry code expects a CCW outline. ConstructPlainHull derives the CW bottom
             // face from it.
-            this.Contour.Winding = WindingRule.CCW;
+            this.Contour.Winding = WindingRule.CounterClockwise;
             this.Contour.RemoveUnnecessaryPoints();
             
 			this.FloorProps.Materials.CloneOrInstantiateVisuMaterials();
@@ -978,7 +978,7 @@ namespace Brivelin.CyAEC.Elements
             hullSolid=new Solid();
             
             Poly2 newPoly=new Poly2(this.Contour);
-            newPoly.Winding=WindingRule.CCW;
+            newPoly.Winding=WindingRule.CounterClockwise;
             
             hullSolid.Sweep(new Poly3(newPoly,this.transformation.Matrix.Origin.z),
                             new Vector3(0,0,this.Thickness),
@@ -1041,7 +1041,7 @@ namespace Brivelin.CyAEC.Elements
             
             // The bottom face takes the reverse winding of the top face so that both cap normals
             // point out of the solid.
-            polyBottom.Winding = WindingRule.CW;
+            polyBottom.Winding = WindingRule.Clockwise;
             
             for(int i = 0; i < this.Layout.Layers.Count; i++)
             {
@@ -1092,7 +1092,7 @@ namespace Brivelin.CyAEC.Elements
 		
 	    static FillProperties CreateDefaultFill()
 	    {
-	        FillProperties fp=new FillProperties(FillStyle.HatchStyle,Color.Black,System.Drawing.Drawing2D.HatchStyle.BackwardDiagonal);
+	        FillProperties fp=new FillProperties(FillStyle.Hatch,Color.Black,System.Drawing.Drawing2D.HatchStyle.BackwardDiagonal);
 	        fp.BackColor=Color.Transparent;
 	        return fp;
 	    }

@@ -632,7 +632,7 @@ namespace Brivelin.CyAEC.Elements
 			// convex hull, so concave shapes show as their outer envelope.
 			Poly3ExList polyList = GetOpeningPolys();
 			polyList.Rotate( Vector3.zeroVector, Vector3.unitX, RefNormalRotationXY );
-			Poly2 poly2 = polyList.Flatten( Util.PlaneType.XY ).ConvexHull();
+			Poly2 poly2 = polyList.Flatten( Util.PlaneType.PlaneXY ).ConvexHull();
 			poly2.RemoveUnnecessaryPoints();
 			return new Poly3( poly2 );
 		}

@@ -556,7 +556,7 @@ namespace Brivelin.CyAEC.Elements
 				contour.ScaleTo(this.Width , this.Height);
 				Poly2 retval = contour.GetPolygon();
 				
-				retval.Winding = CyMath.Util.WindingRule.CYGEO_CCW;
+				retval.Winding = CyMath.Util.WindingRule.CounterClockwise;
 			    BaseOpeningProperties opProps = this.OpeningProps;
 
 				switch(contourType)
@@ -603,7 +603,7 @@ namespace Brivelin.CyAEC.Elements
 			{
 				return null;
 			}
-			return openingPoly.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
+			return openingPoly.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
 		}
 		/// <summary>
 		/// Gets a Poly3List that describes the opening.
@@ -1112,7 +1112,7 @@ namespace Brivelin.CyAEC.Elements
 			{
 				efPoly2.Flip(false , true);
 			}
-			efPoly2.Winding = CyMath.Util.WindingRule.CYGEO_CCW;
+			efPoly2.Winding = CyMath.Util.WindingRule.CounterClockwise;
 			if(useSolidOverlap && objectProperties != null)
 			{
 				if(objectProperties.ParapetHeight.NearZero())
@@ -1128,7 +1128,7 @@ namespace Brivelin.CyAEC.Elements
 			{
 				flipped2DPoly.Rotate(this.refNormalRotation);
 			}
-			Poly3 parallelPoly = flipped2DPoly.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
+			Poly3 parallelPoly = flipped2DPoly.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
 
 			if(this.mirrorOpeningSolid)
 			{
@@ -1183,8 +1183,8 @@ namespace Brivelin.CyAEC.Elements
 						ssPoly2.Rotate(this.refNormalRotation);
 						efPoly2CC.Rotate(this.refNormalRotation);
 					}
-					Poly3 upperPoly = ssPoly2.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
-					Poly3 upperPolyCC = efPoly2CC.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
+					Poly3 upperPoly = ssPoly2.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
+					Poly3 upperPolyCC = efPoly2CC.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
 					newFacetHeight = this.parentDepth - maxShift - this.elementContour.ElementThickness + this.solidDeeperInside;
 					if(useSolidOverlap) newFacetHeight += 0.01;
 					if(newFacetHeight > 0)
@@ -1225,8 +1225,8 @@ namespace Brivelin.CyAEC.Elements
 							ssPoly2.Rotate(this.refNormalRotation);
 							ssPoly2Opposite.Rotate(this.refNormalRotation);
 						}
-						Poly3 poly1 = ssPoly2.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
-						Poly3 poly2 = ssPoly2Opposite.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
+						Poly3 poly1 = ssPoly2.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
+						Poly3 poly2 = ssPoly2Opposite.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
 						poly2.Translate(CyMath.Vector3.unitY * newFacetHeight);
 						retval.PolyBox(poly1 , poly2);
 					}
@@ -1254,7 +1254,7 @@ namespace Brivelin.CyAEC.Elements
 				{
 					flipped2DPoly.Rotate(this.refNormalRotation);
 				}
-				parallelPoly = flipped2DPoly.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
+				parallelPoly = flipped2DPoly.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
 				newFacetHeight = ops.RabbetDepth + this.solidDeeperOutside;
 				if(useSolidOverlap) newFacetHeight += 0.01;
 				subSolid.Sweep(parallelPoly , CyMath.Vector3.unitY * newFacetHeight);
@@ -1276,7 +1276,7 @@ namespace Brivelin.CyAEC.Elements
 				{
 					flipped2DPoly.Rotate(this.refNormalRotation);
 				}
-				parallelPoly = flipped2DPoly.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
+				parallelPoly = flipped2DPoly.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
 				newFacetHeight = this.parentDepth - ops.RabbetDepth + this.solidDeeperInside;
 				if(useSolidOverlap) newFacetHeight += 0.01;
 				subSolid.Sweep(parallelPoly , CyMath.Vector3.unitY * newFacetHeight);
@@ -1892,7 +1892,7 @@ namespace Brivelin.CyAEC.Elements
             {
                 return null;
             }
-            Poly2List polyClipRes = Poly2Clipper.Clip(Poly2Clipper.OperationType.CLIP_INTERSECTION, nichePoly, envelopePoly2);
+            Poly2List polyClipRes = Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, nichePoly, envelopePoly2);
             if (polyClipRes != null && polyClipRes.Count >= 1)
             {
                 nichePoly.CopyValuesFrom(polyClipRes[0]);

@@ -361,8 +361,8 @@ namespace Brivelin.CyAEC.Elements
     public bool CanDoModification(ResizeModifications modification)
     {
       if (FlagSet.AnyFlagsSet(modification,
-                              (ResizeModifications.StretchP2 |
-                               ResizeModifications.StretchP3)))
+                              (ResizeModifications.Resize |
+                               ResizeModifications.Resize)))
       {
         // only resizing at P1 allowed
         return false;

@@ -544,7 +544,7 @@ namespace Brivelin.CyAEC.Elements{ using A = Brivelin.CyAEC;
          CAO.BaseOpeningProperties openingProps = OpeningProps;
 
          CAO.WindowRepresentationProperties winRepProps = WindowRepresentationProps;
-         if (winRepProps == null || winRepProps.DefaultRepresentationType == CAO.WindowRepresentationProperties.WindowRepresentationType.Empty)
+         if (winRepProps == null || winRepProps.DefaultRepresentationType == CAO.WindowRepresentationProperties.WindowRepresentationType.None)
             return result;
 
          CMG2D.Poly2 cutPoly = null;

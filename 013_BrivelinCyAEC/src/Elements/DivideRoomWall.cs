@@ -126,7 +126,7 @@ namespace Brivelin.CyAEC.Elements
                 }
                 catch (Exception ex)
                 {
-                    Logging.Log(this, "Error creating Poly2 from DivideRoom", ex.ToString(), LoggingType.LOG_ERROR);
+                    Logging.Log(this, "Error creating Poly2 from DivideRoom", ex.ToString(), LoggingType.Error);
                 }
                 return poly;
             }
@@ -276,7 +276,7 @@ namespace Brivelin.CyAEC.Elements
             poly.Closed = true;
             lists.Add(new Poly3(poly, height + Height));
             arraylist.Add(Props.Materials[lateralMatID].VisuMaterialIndex);
-            poly.Winding = Util.WindingRule.CounterClockWise;
+            poly.Winding = Util.WindingRule.CounterClockwise;
             lists.Add(new Poly3(poly, height));
             arraylist.Add(Props.Materials[lateralMatID].VisuMaterialIndex);
 

@@ -205,7 +205,7 @@ namespace Brivelin.CyAEC.Elements{ using A = Brivelin.CyAEC;
 			// faces point outwards.
 			polys.Add(new CMG3D.Poly3(contour, highLevel));
 
-			contour.Winding = CM.Util.WindingRule.CW;
+			contour.Winding = CM.Util.WindingRule.Clockwise;
 			polys.Add(new CMG3D.Poly3(contour, level));
 			
 			for (Int32 i = 0; i < this.parentRoom.Contour.PointCount; i++)

@@ -410,7 +410,7 @@ namespace Brivelin.CyAEC.Materials
 					// save textures.
 					for (int i = 0; i < textureList.Count; i++)
 					{
-						chunk = CygFile.CreateTextureChunk(textureList[i], FileEmbeddingType.EmbedData);
+						chunk = CygFile.CreateTextureChunk(textureList[i], FileEmbeddingType.Always);
 						if(chunk != null)
 							file.Chunks.Add(chunk);
 					}

@@ -529,7 +529,7 @@ namespace Brivelin.CyAEC.Materials
 			this.numSpecificThermalCapacity.MaxValue = 100000D;
 			this.numSpecificThermalCapacity.Name = "xn";
 			this.numSpecificThermalCapacity.Value = 1D;
-			this.numSpecificThermalCapacity.ValueType = Brivelin.CyGUI.Controls.NumericValueType.heatCapacity;
+			this.numSpecificThermalCapacity.ValueType = Brivelin.CyGUI.Controls.NumericValueType.ThermalCapacity;
 			// 
 			// textToken
 			// 
@@ -550,7 +550,7 @@ namespace Brivelin.CyAEC.Materials
 			this.numThermalConductivity.MaxValue = 100000D;
 			this.numThermalConductivity.Name = "xm";
 			this.numThermalConductivity.Value = 1D;
-			this.numThermalConductivity.ValueType = Brivelin.CyGUI.Controls.NumericValueType.thermalConductivity;
+			this.numThermalConductivity.ValueType = Brivelin.CyGUI.Controls.NumericValueType.ThermalConductivity;
 			// 
 			// labelThermalConductivity
 			// 
@@ -566,7 +566,7 @@ namespace Brivelin.CyAEC.Materials
 			this.numWeightDensity.MaxValue = 100000D;
 			this.numWeightDensity.Name = "xj";
 			this.numWeightDensity.Value = 1D;
-			this.numWeightDensity.ValueType = Brivelin.CyGUI.Controls.NumericValueType.density;
+			this.numWeightDensity.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Density;
 			// 
 			// labelWeightDensity
 			// 
@@ -588,7 +588,7 @@ namespace Brivelin.CyAEC.Materials
 			this.numRawDensity.MaxValue = 100000D;
 			this.numRawDensity.Name = "xk";
 			this.numRawDensity.Value = 1D;
-			this.numRawDensity.ValueType = Brivelin.CyGUI.Controls.NumericValueType.rawDensity;
+			this.numRawDensity.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Density;
 			// 
 			// labelName
 			// 

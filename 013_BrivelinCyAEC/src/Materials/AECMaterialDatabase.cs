@@ -92,7 +92,7 @@ namespace Brivelin.CyAEC.Materials
             // All materials are in the root
             foreach (CyConfigOption option in defaultConfig.Categories[0].Options)
             {
-                if (option.ValueType == CyConfigValueType.String)
+                if (option.ValueType == CyConfigValueType.SystemString)
                 {
                     // SortedList.Add throws on a duplicate key. Inside this loop nothing catches
                     // that, so a repeated option name makes the method throw part way through.

@@ -325,7 +325,7 @@ namespace Brivelin.CyAEC.Model
                     foreach (Poly2 var in contours)
                     {
                         // Make sure the outline is on the CCW winding
-                        var.Winding = Util.WindingRule.CCW;
+                        var.Winding = Util.WindingRule.CounterClockwise;
 
                         // Make an outline poly
                         Poly3 poly3 = new Poly3(var, curStory.Level);
@@ -387,7 +387,7 @@ namespace Brivelin.CyAEC.Model
 
                 foreach (Poly2 var in contours)
                 {
-                    var.Winding = Util.WindingRule.CCW;
+                    var.Winding = Util.WindingRule.CounterClockwise;
 
                     // The lowest story starts 0.01 below its level and the top story is 0.01
                     // taller, so the stack of solids sticks out past the floor and roof planes.
@@ -971,7 +971,7 @@ namespace Brivelin.CyAEC.Model
                     if (Application.ActiveViewMap != null)
                     {
                         Application.ActiveViewMap.ActiveFoil = currentStory.CurrentFoil;
-                        Document.UpdateAllViews(ViewUpdateReason.FoilVisibilityRollout, Application.ActiveViewMap);
+                        Document.UpdateAllViews(ViewUpdateReason.InvalidateView, Application.ActiveViewMap);
                     }
                 }
             }

@@ -752,7 +752,7 @@ namespace Brivelin.CyAEC.Model
                 {
                     // The niches are cut out of the contour. Only the first resulting polygon is
                     // kept.
-                    var clipList = Poly2Clipper.Clip(Poly2Clipper.OperationType.clDifference, new Poly2Ex(newcontour), newPolyList);
+                    var clipList = Poly2Clipper.Clip(Poly2Clipper.OperationType.Difference, new Poly2Ex(newcontour), newPolyList);
                     if (clipList != null)
                     {
                         clipList.RemoveInvalidPolygons();
@@ -1120,12 +1120,12 @@ namespace Brivelin.CyAEC.Model
 
         public Brivelin.CyGUI.Drawing.HAlignment GetAutoHAlign(int childTextIndex)
         {
-            return HAlignment.Centered;
+            return HAlignment.Center;
         }
 
         public Brivelin.CyGUI.Drawing.VAlignment GetAutoVAlign(int childTextIndex)
         {
-            return VAlignment.Centered;
+            return VAlignment.Center;
         }
 
         #endregion
@@ -1824,7 +1824,7 @@ namespace Brivelin.CyAEC.Model
             {
                 // The cut keeps only the parts of the contour that overlap those footprints.
                 // Invalid results are dropped before the count check below.
-                nichePolyList = Poly2Clipper.Clip(Poly2Clipper.OperationType.clIntersection, new Poly2Ex(conturToProcess), polysOfAreaType);
+                nichePolyList = Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, new Poly2Ex(conturToProcess), polysOfAreaType);
                 nichePolyList.RemoveInvalidPolygons();
             }
             else
@@ -2383,7 +2383,7 @@ namespace Brivelin.CyAEC.Model
             foreach (var poly in polys1)
             {
                 var poly2 = new Poly2Ex(poly);
-                var clippedAreas = Poly2Clipper.Clip(Poly2Clipper.OperationType.clIntersection, poly2, poly2DList);
+                var clippedAreas = Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, poly2, poly2DList);
                 if (clippedAreas != null)
                 {
                     if (clippedAreas.Count > 0)

@@ -2120,7 +2120,7 @@ namespace Brivelin.CyAEC.Model
 						// with existing rooms.
 						setting.RemoveDuplicates();
 						setting.RemoveUnnecessaryPoints();
-						setting.Winding = Util.WindingRule.ccw;
+						setting.Winding = Util.WindingRule.CounterClockwise;
 
 						HlpSetting cs = new HlpSetting (setting, workOutSegmentList);
 						contourList.Add (cs);

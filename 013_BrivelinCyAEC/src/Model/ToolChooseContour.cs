@@ -146,9 +146,9 @@ namespace Brivelin.CyAEC.Model
 				// The chosen contour is the tool's result; without one the click is ignored and
 				// the tool keeps waiting.
 				resultingObject = outlineContours[currentContour];
-				return Result.Done_WithPointAndObject;
+				return Result.Done;
 			}
-			return Result.Wait_ForPoint;
+			return Result.Point;
 		}
 
 		/// <summary>

@@ -49,7 +49,7 @@ namespace Brivelin.CyAEC.Settings
 				
 				// The category name comes from the data object itself, so the same lookup key
 				// serves reading and writing.
-				string	categoryName = this.Diverse.GetCategoryName(CyConfigCategoryType.Defaults);
+				string	categoryName = this.Diverse.GetCategoryName(CyConfigCategoryType.DefaultData);
 				eventArgs.ConfigCategory = GlobalConfig.Categories[categoryName];
 	
 				// The result is not checked; a missing category leaves the current values

@@ -10,6 +10,9 @@ namespace Brivelin.CyMath.Geo2D
         /// <summary>Two corner arcs joined by a larger middle arc.</summary>
         ThreeCentered,
         /// <summary>Two intersecting arcs.</summary>
-        Pointed
+        Pointed,
+        // names of other versions the 013 files use: same-meaning values, the rest added at the end.
+        Flat,
+        Halfcircle
     }
 }

@@ -39,7 +39,11 @@ namespace Brivelin.CyMath.Geo3D
             /// <summary>
             /// Duplicate points removed.
             /// </summary>
-            RemoveDuplicates = 8
+            RemoveDuplicates = 8,
+            // names of other versions the 013 files use: same-meaning values, the rest added at the end.
+            CheckDebugOverlapping = 0x10,
+            CheckDebugProject = 0x20,
+            CheckDebugVertexCount = 0x40
         }
 
         /// <summary>

@@ -29,10 +29,10 @@ namespace Brivelin.CyAEC.Controls.OpeningConstruction
         private IContainer components = null;
 
         static readonly LineProperties areaLineProps =
-                new LineProperties(LineStyle.SOLID_LINE, 0.01f, Color.Black)
-                        {PenStyle = PenStyle.SOLID_JLINE };
+                new LineProperties(LineStyle.Solid, 0.01f, Color.Black)
+                        {PenStyle = PenStyle.Solid };
         static readonly FillProperties areaPolyProps =
-                new FillProperties(FillStyle.DIAGDOWN_BRUSHFILL, Color.White)
+                new FillProperties(FillStyle.Hatch, Color.White)
                         {
                                 LinearGradientMode = LinearGradientMode.ForwardDiagonal,
                                 BackColor = Color.PowderBlue
@@ -40,7 +40,7 @@ namespace Brivelin.CyAEC.Controls.OpeningConstruction
         static readonly LineProperties barLineProps =
                 new LineProperties(0.18f, Color.Black);
         static readonly FillProperties barPolyProps =
-                new FillProperties(FillStyle.SOLID_BRUSHFILL, Color.Brown);
+                new FillProperties(FillStyle.Solid, Color.Brown);
 
         #endregion
 

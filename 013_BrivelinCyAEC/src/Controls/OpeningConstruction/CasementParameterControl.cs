@@ -375,7 +375,7 @@ namespace Brivelin.CyAEC.Controls.OpeningConstruction
 			{
 				if (arch.ArchType == ArchType.Flat)
 				{
-					arch.ArchType = ArchType.Round;
+					arch.ArchType = ArchType.Halfcircle;
 					FireParameterChanged();
 				}
 			}

@@ -62,7 +62,7 @@ namespace Brivelin.CyAEC.Elements.Ceiling
             this.thickness = 0.1;
 
             this.lineProps = new LineProperties(LineProperties.Default);
-            this.lineProps.PenStyle = PenStyle.SOLID_JLINE;
+            this.lineProps.PenStyle = PenStyle.Solid;
 
             this.texTransform = new Transform3D();
             int index = texTransformList.Add(texTransform);

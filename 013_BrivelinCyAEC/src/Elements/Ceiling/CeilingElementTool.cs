@@ -108,11 +108,11 @@ namespace Brivelin.CyAEC.Elements.Ceiling
 
             // The rubber band is cleared before the cursor changes and redrawn afterwards, so
             // stale rubber-band objects are not left visible.
-            this.UpdateAllViews(ViewUpdateReason.ClearRubberbandLayer);
+            this.UpdateAllViews(ViewUpdateReason.ClearCursor);
 
             this.UpdateCursor();
 
-            this.UpdateAllViews(ViewUpdateReason.AddRubberbandObjects);
+            this.UpdateAllViews(ViewUpdateReason.DrawCursor);
         }
 
         /// <summary>
@@ -203,14 +203,14 @@ namespace Brivelin.CyAEC.Elements.Ceiling
 
             if (update)
             {
-                this.UpdateAllViews(ViewUpdateReason.UpdateRubberbandLayer);
+                this.UpdateAllViews(ViewUpdateReason.ReplaceCursor);
 
                 this.UpdateCursor();
 
-                this.UpdateAllViews(ViewUpdateReason.UpdateRubberbandLayer);
+                this.UpdateAllViews(ViewUpdateReason.ReplaceCursor);
             }
 
-            return Tool.Result.Processed;
+            return Tool.Result.Done;
         }
 
         #endregion // ITool
@@ -241,7 +241,7 @@ namespace Brivelin.CyAEC.Elements.Ceiling
         {
             if (updateViews)
             {
-                this.UpdateAllViews(ViewUpdateReason.ClearRubberbandLayer);
+                this.UpdateAllViews(ViewUpdateReason.ClearCursor);
             }
 
             // Puts the point at mid-thickness of the ceiling. Example: plane z 3.0, level 0.2 and
@@ -255,7 +255,7 @@ namespace Brivelin.CyAEC.Elements.Ceiling
 
             if (updateViews)
             {
-                this.UpdateAllViews(ViewUpdateReason.AddRubberbandObjects);
+                this.UpdateAllViews(ViewUpdateReason.DrawCursor);
             }
         }
 

@@ -252,7 +252,7 @@ namespace Brivelin.CyAEC.Elements.InternalCladding
             this.numThickness.Size = new System.Drawing.Size(144, 22);
             this.numThickness.TabIndex = 3;
             this.numThickness.Value = 1;
-            this.numThickness.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Distance;
+            this.numThickness.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // lblThickness
             // 

@@ -309,7 +309,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction {
 			int insideTx = profile.MaterialIndexInside;
 			int outsideTx = profile.MaterialIndexOutside;
 			foreach (Poly2 contour in barContours) {
-				contour.Winding = Util.WindingRule.Negative;
+				contour.Winding = Util.WindingRule.Clockwise;
 				Poly3 poly = contour.Raise(Util.AxisType.AxisXZ, Plane.planeXZ);
 				Vector3 sweep;
 				if (insideTx != outsideTx) {

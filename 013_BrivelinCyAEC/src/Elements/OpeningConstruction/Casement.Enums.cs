@@ -65,7 +65,9 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
     /// <summary> The construction is for a Door.</summary>
     Door     = 1,
     /// <summary> Show over wall barrier.</summary>
-    UseParapet    = 2
+    UseParapet    = 2,
+    // names of other versions the 013 files use: same-meaning values, the rest added at the end.
+    Standard = 0
   }
 
 

@@ -512,7 +512,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 
 					for (int i = 1; i < casements.Count; i++) {
 						Poly2 shapeNew = (Poly2)casements[i].Shape.Contour.Clone();
-						Poly2List results = Poly2Clipper.Clip(Poly2Clipper.OperationType.ctUnion, shapeUnion, shapeNew);
+						Poly2List results = Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, shapeUnion, shapeNew);
 
 						// Perform with offset, otherwise we end up with an invalid polygon
 
@@ -528,7 +528,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 							// overlap, and the union yields one valid polygon.
 							shapeUnion.Inflate(ToleranceFrameShapeClip);
 							shapeNew.Inflate(ToleranceFrameShapeClip);
-							results = Poly2Clipper.Clip(Poly2Clipper.OperationType.ctUnion, shapeUnion, shapeNew);
+							results = Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, shapeUnion, shapeNew);
 
 							if (results != null && results.Count == 1 && results[0].IsValid) {
 								results[0].Inflate(-ToleranceFrameShapeClip);
@@ -662,7 +662,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 					Poly2 poly = element.CreateOutlinePoly2(ToleranceNodeInside);
 					// Element outlines are forced clockwise so the union treats them with one
 					// consistent winding.
-					poly.Winding = WindingRule.CW;
+					poly.Winding = WindingRule.Clockwise;
 					int pn = casements.Add(poly);
 				}
 			}
@@ -674,10 +674,10 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 				if (casements.Count > 1) {
 					Poly2Ex src = new Poly2Ex(casements[0]);
 					casements.RemoveAt(0);
-					casements = Poly2Clipper.Clip(Poly2Clipper.OperationType.ctUnion, src, casements);
+					casements = Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, src, casements);
 				}
 
-				intersection = Poly2Clipper.Clip(Poly2Clipper.OperationType.ctUnion, rasterRect, casements);
+				intersection = Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, rasterRect, casements);
 			}
 			else {
 				intersection = rasterRect.Contours;
@@ -687,7 +687,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 				for (int j = 0; j < rasterCells.GetLength(1); j++) {
 					if (IsRasterCellUsed(i, j)) {
 						Poly2List result = Poly2Clipper.Clip(
-							Poly2Clipper.OperationType.ctIntersection,
+							Poly2Clipper.OperationType.Intersection,
 							new Poly2Ex(rasterCells[i, j].CreatePolygon()),
 							intersection);
 

@@ -295,8 +295,8 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
         public Poly3 CreateOutlinePoly3()
 		{
 	    	Poly2 pPoly = this.CreateOutlinePoly2(0);
-			pPoly.Winding = CyMath.Util.WindingRule.CLOCKWISE;
-	    	return pPoly.Raise(CyMath.Util.AxisType.Y_TYPE,Plane.planeXZ);			
+			pPoly.Winding = CyMath.Util.WindingRule.Clockwise;
+	    	return pPoly.Raise(CyMath.Util.AxisType.YAxis,Plane.planeXZ);			
 		}
 
         ///<summary>Set <see cref="Profile"/> of this element.
@@ -621,7 +621,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
     #region CasementArchHalf
     ///<summary>A casement segment in form of an arch, half</summary>
     ///<remarks> use <see cref="Casement.ArchType"/> to get type <see cref="CyMath.Geo2D.ArchType.CHURCH"/> or 
-    /// <see cref="CyMath.Geo2D.ArchType.GOTHIC"/>
+    /// <see cref="CyMath.Geo2D.ArchType.Pointed"/>
     ///</remarks>
     [System.Serializable]
     public class CasementArchHalf : CasementArch
@@ -707,7 +707,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
         ///<summary>Get a name for presentation to a user</summary>
         override public string GetTypeName()
         {
-            return ArchType == CyMath.Geo2D.ArchType.GOTHIC ? ResourceHelper.GetString("R_CASEMENT_ARCH_GOTHIC_HALF") : ResourceHelper.GetString("R_CASEMENT_ARCH_ROMANIC_HALF");
+            return ArchType == CyMath.Geo2D.ArchType.Pointed ? ResourceHelper.GetString("R_CASEMENT_ARCH_GOTHIC_HALF") : ResourceHelper.GetString("R_CASEMENT_ARCH_ROMANIC_HALF");
         }
         #endregion
     }

@@ -73,7 +73,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 			Poly2 poly2 = this.shape.Contour;
             // The winding is forced to negative before raising, so the sweep direction gives
             // consistently oriented solids. This changes the shared contour in place.
-            poly2.Winding = Util.WindingRule.Negative;
+            poly2.Winding = Util.WindingRule.Clockwise;
 			Poly3 poly3 = poly2.Raise(Util.AxisType.Y, Plane.planeXZ);
 			
 			// For example, a profile depth of 0.07, a filling depth of 0.01 and an offset of 0

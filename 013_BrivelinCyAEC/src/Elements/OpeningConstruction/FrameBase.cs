@@ -316,18 +316,18 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 					{
 						switch (planeType)
 						{
-							case PlaneType.XY:
+							case PlaneType.PlaneXY:
 							default:
 								next.Points.Add(new Vector3((innerContour.Points[innerRectCounter % innerContour.PointCount]).x,
 																							(innerContour.Points[innerRectCounter % innerContour.PointCount]).y,
 																							0));
 								break;
-							case PlaneType.XZ:
+							case PlaneType.PlaneXZ:
 								next.Points.Add(new Vector3((innerContour.Points[innerRectCounter % innerContour.PointCount]).x,
 																							0,
 																							(innerContour.Points[innerRectCounter % innerContour.PointCount]).y));
 								break;
-							case PlaneType.YZ:
+							case PlaneType.PlaneYZ:
 								next.Points.Add(new Vector3(0,
 																							(innerContour.Points[innerRectCounter % innerContour.PointCount]).x,
 																							(innerContour.Points[innerRectCounter % innerContour.PointCount]).y));
@@ -343,19 +343,19 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 					{
 						switch (planeType)
 						{
-							case PlaneType.XY:
+							case PlaneType.PlaneXY:
 							default:
 								next.Points.Add(new Vector3(outerContour.Points[outerRectCounter % outerContour.PointCount].x,
 																									outerContour.Points[outerRectCounter % outerContour.PointCount].y,
 																									0));
 								break;
-							case PlaneType.XZ:
+							case PlaneType.PlaneXZ:
 								next.Points.Add(new Vector3(outerContour.Points[outerRectCounter % outerContour.PointCount].x,
 																									0,
 																									outerContour.Points[outerRectCounter % outerContour.PointCount].y));
 								break;
 
-							case PlaneType.YZ:
+							case PlaneType.PlaneYZ:
 								next.Points.Add(new Vector3(0,
 																									outerContour.Points[outerRectCounter % outerContour.PointCount].x,
 																									outerContour.Points[outerRectCounter % outerContour.PointCount].y));
@@ -390,7 +390,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 		{
 			if (solids == null || profile == null)
 				throw new BaseArgumentNullException("renderer");
-			Poly3List outlines = CreateSolidOutlines(PlaneType.XZ);
+			Poly3List outlines = CreateSolidOutlines(PlaneType.PlaneXZ);
 			if (outlines == null || outlines.Count == 0)
 				return;
 

@@ -40,8 +40,8 @@ namespace Brivelin.CyAEC.Elements.Openings
 		{
 			// A new door starts with both edge lines invisible. The copy and serialization
 			// constructors take their edge styles from the base instead.
-			InnerEdgeLineProps.LineStyle = LineStyle.Invisible;
-			OuterEdgeLineProps.LineStyle = LineStyle.Invisible;
+			InnerEdgeLineProps.LineStyle = LineStyle.Empty;
+			OuterEdgeLineProps.LineStyle = LineStyle.Empty;
 		}
 
 		public DoorRepresentationProperties(DoorRepresentationProperties source) : base(source)

@@ -38,6 +38,8 @@ namespace Brivelin.CyAEC.Elements.Openings
     None    = 0,
     Inside  = 1,
     Outside = 2,
+    // names of other versions the 013 files use: same-meaning values, the rest added at the end.
+    Middle
   }
   /// <summary>
   /// Wall is 0, so an unset hole field reads as a wall hole.

@@ -316,7 +316,7 @@ namespace Brivelin.CyAEC.Elements.Openings
 				{
 					// Only the two single-leaf types allow the hinge side to be chosen.
 					if (parent.ElementContour != null)
-						return parent.ElementContour.ElementType == BaseOpeningObject.OpeningObjectType.SingleLeaf ||
+						return parent.ElementContour.ElementType == BaseOpeningObject.OpeningObjectType.SingleLeafLeftHinge ||
 						       parent.ElementContour.ElementType == BaseOpeningObject.OpeningObjectType.SingleLeafRightHinge;
 				}
 			}

@@ -786,7 +786,7 @@ namespace Brivelin.CyAEC.Elements.Openings
             Poly2 openingPoly = element.GetPolygon();
             // Clockwise winding fixes the edge direction that ProcessProfilesHorizontalRange
             // relies on to pick edges.
-            openingPoly.Winding = Util.WindingRule.CW;
+            openingPoly.Winding = Util.WindingRule.Clockwise;
 
             if (!Util.NearZero(opening.RefNormalRotation))
             {

@@ -26,7 +26,9 @@ namespace Brivelin.CyAEC.Elements.Openings
 			None				= 0,
 			SingleLine			= 1,
 			DoubleLine			= 2,
-            DoubleLineWithJambs = 3
+            DoubleLineWithJambs = 3,
+			// names of other versions the 013 files use: same-meaning values, the rest added at the end.
+			ObjectsRepresentation
 		}
 		/// <summary>
 		/// These initial values apply only to instances built by the type constructor. Copies and

@@ -3345,7 +3345,9 @@ namespace Brivelin.CySolid
 		{
 			CenterOnly = 0,
 			CenterAndBottomPolyWinding = 1,
-			CenterAndTopPolyWinding = 2
+			CenterAndTopPolyWinding = 2,
+			// names of other versions the 013 files use: same-meaning values, the rest added at the end.
+			RightHandUpwardFaceNormals
 		}
 
 		private class FaceInfo

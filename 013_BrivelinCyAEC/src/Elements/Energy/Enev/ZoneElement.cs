@@ -423,7 +423,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
                 // state.
                 if (undo)
                 {
-                    bool done = Document.DocUndoManager.AddOneEntry(UndoManager.UndoType.ChangeObject, this);
+                    bool done = Document.DocUndoManager.AddOneEntry(UndoManager.UndoType.Changed, this);
                 }
                 this.ZoneDataProps.CopyValuesFrom(zprops);
                 ViewManRefresch();

@@ -27,7 +27,9 @@ namespace Brivelin.PrilaZo.Configuration
     DefaultDialogData
     , DefaultData
     , PlugIn
-    , Session
+    , Session,
+    // names of other versions the 013 files use: same-meaning values, the rest added at the end.
+    Tools
   }
 
   /// <summary>

@@ -32,7 +32,9 @@ namespace Brivelin.PrilaZo.IO
     Part,
     Symbol,
     Script,
-    Language
+    Language,
+    // names of other versions the 013 files use: same-meaning values, the rest added at the end.
+    DXF
   }
 
   /// <summary>
@@ -51,7 +53,9 @@ namespace Brivelin.PrilaZo.IO
   public enum FileTypeCategoryFlags
   {
     None = 0x0,
-    AllowUseObjectSize = 0x1
+    AllowUseObjectSize = 0x1,
+    // names of other versions the 013 files use: same-meaning values, the rest added at the end.
+    SupportsModel = 0x2
   }
 
   /// <summary>
@@ -76,7 +80,10 @@ namespace Brivelin.PrilaZo.IO
   {
     None = 0,
     ReadOnly = 0x01,
-    Network = 0x02
+    Network = 0x02,
+    // names of other versions the 013 files use: same-meaning values, the rest added at the end.
+    Primary = 0x4,
+    Secondary = 0x8
   }
 
   #endregion

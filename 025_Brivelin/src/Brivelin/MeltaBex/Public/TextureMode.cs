@@ -14,6 +14,8 @@ namespace Brivelin.MeltaBex.Public
     /// <summary>
     /// Box mapping: each face is projected along its main axis.
     /// </summary>
-    Cuboid
+    Cuboid,
+    // names of other versions the 013 files use: same-meaning values, the rest added at the end.
+    None
   };
 }
