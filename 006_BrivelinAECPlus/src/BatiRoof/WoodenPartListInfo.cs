@@ -6,21 +6,17 @@ using System.Collections;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Relation;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.Roof;
 
 
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Settings;
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements.Roof;
 
-using Brivelin.CyGUI.CGUtil;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath;
 using Brivelin.CySolid;
-using Brivelin.PrilaZo.Interfaces;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.CyNcStruct.PartsList;
@@ -145,7 +141,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
                 return null;
             }
 
@@ -179,7 +175,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch(Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
             }
         }
 
@@ -279,7 +275,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
             }
         }
 
@@ -304,7 +300,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
             }
         }
 
@@ -338,7 +334,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
             }
 
 

@@ -1,7 +1,6 @@
 using System;
 
 using Brivelin.CyNcStruct;
-using Brivelin.CyNcStruct.Paint;
 using Brivelin.CyNcStruct.Lib3D;
 
 
@@ -18,16 +17,13 @@ using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.AECPlus.Elements;
 
 
-using Brivelin.CyCore.Relation;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.CyAEC.Elements;
 
 using System.Windows.Forms;
-using Brivelin.PrilaZo.Interfaces;
-using Brivelin.CyCore.Relation.Interfaces;
 
 
-namespace AECPlus.BatiRoof
+namespace A
 {
     internal class TL
     {
@@ -120,7 +116,7 @@ namespace AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(re0, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(re0, ex.StackTrace, LoggingType.Fatal);
                 return false;
             }
         }
@@ -128,28 +124,28 @@ namespace AECPlus.BatiRoof
 
     internal class AL
     {
-        public GarmeZoEdge ra0;
-        public GarmeZoEdge ra1;
+        public GarmeZoEdge gn;
+        public GarmeZoEdge M;
 
         public AL(GarmeZoEdge A1, GarmeZoEdge A2)
         {
-            ra0 = A1;
-            ra1 = A2;
+            gn = A1;
+            M = A2;
         }
-        public static AL FindAxisList(RayXYZ aor)
+        public static AL L(RayXYZ aor)
         {
             try
             {
-                // The ray's tag must be an XL, otherwise the cast fails, is logged and gives null.
-                return ((aor.Tag as XL).aml);
+                // The ray's tag must be an RafterPlacement, otherwise the cast fails, is logged and gives null.
+                return ((aor.Tag as RafterPlacement).Union);
             }
             catch (Exception ex)
             {
-                Logging.Log(null, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(null, ex.StackTrace, LoggingType.Fatal);
                 return null;
             }
         }
-        public static AL FindAxisList(NcNode pNcNode) 
+        public static AL L(NcNode pNcNode) 
         {
             try
             {
@@ -157,7 +153,7 @@ namespace AECPlus.BatiRoof
             }
             catch (Exception ex)
             {
-                Logging.Log(pNcNode, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(pNcNode, ex.StackTrace, LoggingType.Fatal);
                 return null;
             }
         }
@@ -165,10 +161,10 @@ namespace AECPlus.BatiRoof
 
 
         /// <summary>
-        /// Returns true only when the node's ray carries an XL with an AL; otherwise aor and aml
+        /// Returns true only when the node's ray carries an RafterPlacement with an AL; otherwise aor and aml
         /// may be left null.
         /// </summary>
-        public static bool FindAxisList(NcNode pNcNode, out RayXYZ aor, out AL aml)
+        public static bool L(NcNode pNcNode, out RayXYZ aor, out AL aml)
         {
             aor = null;
             aml = null;
@@ -176,13 +172,13 @@ namespace AECPlus.BatiRoof
             try
             {
                 aor = pNcNode.Tag as RayXYZ;
-                XL x = aor.Tag as XL;
-                aml = x.aml;
+                RafterPlacement x = aor.Tag as RafterPlacement;
+                aml = x.Union;
                 return aml !=null;
             }
             catch (Exception ex)
             {
-                Logging.Log(pNcNode, ex.StackTrace, LoggingType.FatalError);
+                Logging.Log(pNcNode, ex.StackTrace, LoggingType.Fatal);
                 return false;
             }
         }
@@ -191,16 +187,16 @@ namespace AECPlus.BatiRoof
 
     internal class HL
     {
-        public PlanePN ppn0;
-        public PlanePN ppn1;
-        public object  oa0;
-        public object oa1;
+        public PlanePN L;
+        public PlanePN M;
+        public object  go;
+        public object gp;
 
 
         public HL(PlanePN P0, PlanePN P1)
         {
-            ppn0 = P0;
-            ppn1 = P1;
+            L = P0;
+            M = P1;
         }
     }
 }

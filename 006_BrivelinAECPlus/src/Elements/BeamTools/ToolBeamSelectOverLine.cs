@@ -6,8 +6,6 @@ using Brivelin.AECPlus.Tools;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Geometry;
-using Brivelin.CyCore.Groups;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
@@ -191,7 +189,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                     this.foundObj.Add(beam);
                 }
                 
-                return Tool.Result.InWork;
+                return Tool.Result.GoOn;
             }
             else
             {
@@ -214,7 +212,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                 // Without a beam cursor the tool stays in work instead of leaving, so foundObj is
                 // not handed back.
                 if(curs==null)
-                    return Tool.Result.InWork;
+                    return Tool.Result.GoOn;
                 curs.ClearLines();
                 return LeaveObject();
             }

@@ -5,8 +5,6 @@ using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Materials;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Elements;
-using Brivelin.CyCore.Model_Elements.Model_Node;
 using Brivelin.CyCore.V2D;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
@@ -18,7 +16,6 @@ using Brivelin.CyNcStruct.Solids;
 using Brivelin.CySolid;
 using Brivelin.PrilaZo;
 using Brivelin.MeltaBex.Public;
-using DortaRo.Elements.BarElements.BarRaw;
 using DortaRo.Common.Tools;
 using Brivelin.AECPlus;
 using Brivelin.AECPlus.Elements.Common;
@@ -110,7 +107,7 @@ namespace DortaRo.Elements.BarElements
 		{
 			// Sub-element changes return null, presumably so that no rebuild data is produced for
 			// this element in that case.
-			if (reason == TreeMutationReason.SubElementsChange)
+			if (reason == TreeMutationReason.Changed)
 			{
 				return null;
 			}
@@ -173,9 +170,9 @@ namespace DortaRo.Elements.BarElements
 
 				if (sourceProps.Bough.Clients.Count != targetProps.Bough.Clients.Count)
 				{
-					sourceProps.SetManuelFlag(ComponentManuelFlags.HeightByUser);
+					sourceProps.SetManuelFlag(ComponentManuelFlags.geometrical);
 					sourceProps.SetManuelFlag(ComponentManuelFlags.Ghost);
-					targetProps.SetManuelFlag(ComponentManuelFlags.HeightByUser);
+					targetProps.SetManuelFlag(ComponentManuelFlags.geometrical);
 					targetProps.SetManuelFlag(ComponentManuelFlags.Ghost);
 				}
 			}
@@ -203,10 +200,10 @@ namespace DortaRo.Elements.BarElements
             {
                 switch (eventArgs.EventArgs.Reason)
                 {
-                    case Brivelin.CyGUI.Base.DialogChangeReason.FormCancel:
+                    case Brivelin.CyGUI.Base.DialogChangeReason.PageReset:
                         updateVisuMaterial();
                         break;
-                    case Brivelin.CyGUI.Base.DialogChangeReason.FormOk:
+                    case Brivelin.CyGUI.Base.DialogChangeReason.ApplyData:
                         ConstructSolidGeometry();
                         visualizationObject = CreateVisualizationObject();
                         break;
@@ -240,7 +237,7 @@ namespace DortaRo.Elements.BarElements
 			}
 			catch (Exception ex)
 			{
-				Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+				Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
 			}
 		}
 
@@ -252,16 +249,16 @@ namespace DortaRo.Elements.BarElements
 
         public override bool IsMutableBy(Modifications modification)
         {
-            if (modification.AnyFlagsSet(Modifications.Elevate))
+            if (modification.AnyFlagsSet(Modifications.MoveZ))
                 return true;
 
-            if (modification.AnyFlagsSet(Modifications.FreeMove))
+            if (modification.AnyFlagsSet((Modifications.MoveX | Modifications.MoveY | Modifications.MoveZ)))
                 return true;
             
-            if (modification.AnyFlagsSet(Modifications.DoRotate | Modifications.DoScale | Modifications.Move3DManipulator))
+            if (modification.AnyFlagsSet((Modifications.RotateX | Modifications.RotateY | Modifications.RotateZ) | Modifications.Transform | Modifications.Transform))
                 return true;
             
-            if (modification.AnyFlagsSet(Modifications.DoMoveV2D | Modifications.MoveOriginTo))
+            if (modification.AnyFlagsSet((Modifications.MoveX | Modifications.MoveY) | (Modifications.MoveX | Modifications.MoveY | Modifications.MoveZ)))
                 return true;
 
             return false;
@@ -286,7 +283,7 @@ namespace DortaRo.Elements.BarElements
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+                Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
                 return new Vector3();
             }
         }
@@ -321,7 +318,7 @@ namespace DortaRo.Elements.BarElements
 				if (viewMan is ViewManTopView) 
 				{
 						bool NcManuel;
-						NcManuel = NcBaseProperties.IsManuel(ComponentManuelFlags.HeightByUser);
+						NcManuel = NcBaseProperties.IsManuel(ComponentManuelFlags.geometrical);
 						LineProperties pens = null;
 						// Parts with a manually set height are drawn with a thin royal-blue pen so
 						// they stand out in plan.
@@ -340,13 +337,13 @@ namespace DortaRo.Elements.BarElements
 						{
 							if (poly3ex.Contours.Count < 1) continue;
 							viewMan.InsertPoly3Ex(this, poly3ex, pens, new FillProperties(), V2DObjectBehaviorFlags.OnPlane |
-								V2DObjectBehaviorFlags.OnView | V2DObjectBehaviorFlags.Editable);
+								V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable);
 						}
 					}
 				}
 				else if (viewMan is ViewManSection)
 				{
-					bool IsManuel = NcBaseProperties.ManuelStatus.AnyFlagsSet((int)ComponentManuelFlags.HeightByUser);
+					bool IsManuel = NcBaseProperties.ManuelStatus.AnyFlagsSet((int)ComponentManuelFlags.geometrical);
 
 					//get drawing style and draw class from the Node if exists
 					Brivelin.AECPlus.AECEventArgs args = new Brivelin.AECPlus.AECEventArgs(viewMan, Brivelin.AECPlus.eAECEventArgsDescription.DrawingClass); 
@@ -384,7 +381,7 @@ namespace DortaRo.Elements.BarElements
 			}
 			catch (Exception ex)
 			{
-				Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+				Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
 			}
 		}
 
@@ -397,7 +394,7 @@ namespace DortaRo.Elements.BarElements
 			}
 			catch (Exception ex)
 			{
-				Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+				Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
 			}
 		}
 
@@ -412,7 +409,7 @@ namespace DortaRo.Elements.BarElements
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+                Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
             }
         }
 
@@ -427,7 +424,7 @@ namespace DortaRo.Elements.BarElements
 			
 
 			// A pasted copy is treated as user-positioned.
-			SetManuel(ComponentManuelFlags.PositionByUser);
+			SetManuel(ComponentManuelFlags.transformed);
 		}
 
         /// <summary>
@@ -526,12 +523,14 @@ namespace DortaRo.Elements.BarElements
                     int index = solids.Add(Cylinder);
                 }
 
+                // The listed cut elements are subtracted from the new solids.
+                NcElementUtils.DifferenceSolids(this);
                 // For Opening creation
                 NcElementUtils.CreateOpeningArea(this);
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+                Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
             }
         }
 
@@ -583,7 +582,7 @@ namespace DortaRo.Elements.BarElements
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+                Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
                 return false;
             }
         }
@@ -610,7 +609,7 @@ namespace DortaRo.Elements.BarElements
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.Exception);
+                Logging.Log(this, ex.StackTrace, LoggingType.ExceptionCaught);
                 return false;
             }
         }
@@ -749,7 +748,7 @@ namespace DortaRo.Elements.BarElements
             }
             catch (Exception ex)
             {
-                Brivelin.PrilaZo.Logging.Log(null, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Exception);
+                Brivelin.PrilaZo.Logging.Log(null, ex.StackTrace, Brivelin.PrilaZo.LoggingType.ExceptionCaught);
                 return false;
             }
         }
@@ -763,7 +762,7 @@ namespace DortaRo.Elements.BarElements
             if (MoveAxis(Bough, refPoint))
             {
                 ConstructSolidGeometry();
-                SetManuel(ComponentManuelFlags.HeightByUser);
+                SetManuel(ComponentManuelFlags.geometrical);
                 return true;
             }
             else
@@ -783,7 +782,7 @@ namespace DortaRo.Elements.BarElements
                 // True when the field is set, or otherwise when the height was set by the user.
                 if (!isManualPossible)
                 {
-                    bool isManual = IsManuel(ComponentManuelFlags.HeightByUser);
+                    bool isManual = IsManuel(ComponentManuelFlags.geometrical);
                     if (isManual)
                         return true;
                     else
@@ -818,7 +817,7 @@ namespace DortaRo.Elements.BarElements
 				}
 
 				// Should never reach here
-				Logging.Log(this, A.VN.L(6259), LoggingType.mbWarning);
+				Logging.Log(this, A.VN.L(6259), LoggingType.Warning);
 				properties = new BarBaseProperties(GetType(), 0, true);
 				var p = Properties.Add(properties);
 				return properties;
@@ -866,7 +865,7 @@ namespace DortaRo.Elements.BarElements
 				{
 					if (node.SolidMaterialIndex < visualizationMaterials.Count)
 					{
-						node.Material.CopyFrom(visualizationMaterials[node.SolidMaterialIndex]);
+						node.Material.CopyFrom(visualizationMaterials[node.SolidMaterialIndex], false);
 						node.TextureTransform.CopyValuesFrom(NcBaseProperties.TextureTransform);
 					}
 
@@ -878,7 +877,7 @@ namespace DortaRo.Elements.BarElements
 			}
 			catch (Exception ex)
 			{
-				Brivelin.PrilaZo.Logging.Log(this, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Exception);
+				Brivelin.PrilaZo.Logging.Log(this, ex.StackTrace, Brivelin.PrilaZo.LoggingType.ExceptionCaught);
 			}
 		}
 

@@ -8,18 +8,14 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.HiddenLine;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
-using Brivelin.CyCore.Public;
 using Brivelin.CyCore.Tools;
 using Brivelin.CySolid;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyGui;
-using Brivelin.CyGui.Tools.Guis;
 using DortaRo.Elements.BarElements;
 using DortaRo.Common.Tools;
-using DortaRo.Common.Nodes;
 using DortaRo.Common;
 
 
@@ -184,7 +180,7 @@ namespace DortaRo.Elements.BarTools
                 }
 			}
 			catch (Exception ex) {
-				Logging.Log(this, 5939, ex, LoggingType.Warning);
+				Logging.Log(this, A.VN.L(5939), ex, LoggingType.Warning);
 			}
 		}
 
@@ -210,7 +206,7 @@ namespace DortaRo.Elements.BarTools
 				}
 			}
 			catch (Exception ex) {
-				Logging.Log(this, 5962, ex, LoggingType.Warning);
+				Logging.Log(this, A.VN.L(5962), ex, LoggingType.Warning);
 			}
 		}
 
@@ -427,7 +423,7 @@ namespace DortaRo.Elements.BarTools
 
 		/// <summary>
 		/// 2D pass over bars, targets and corner targets. Targets and corner targets are drawn
-		/// through their L bar; true is passed only for A_TargetNc.
+		/// through their L bar; true is passed only for BarElementHolder.
 		/// </summary>
 		private void Draw_TargetBox()
 		{
@@ -438,21 +434,21 @@ namespace DortaRo.Elements.BarTools
             foreach (object x in this.theObjects) {
 
 				BarNcBaseElement barEl = null;
-				A_TargetNc tgNc = null;
-				CornerTargetNc cnrTgNc = null;
+				BarElementHolder tgNc = null;
+				BarElementReference cnrTgNc = null;
 				if (x is BarNcBaseElement) {
 					barEl = x as BarNcBaseElement;
 				}
-				else if (x is A_TargetNc) {
-					tgNc = x as A_TargetNc;
+				else if (x is BarElementHolder) {
+					tgNc = x as BarElementHolder;
 					if (tgNc != null) {
-	                    barEl = tgNc.L;
+	                    barEl = tgNc.Element;
                     }
 				}
-				else if (x is CornerTargetNc) {
-					cnrTgNc = x as CornerTargetNc;
+				else if (x is BarElementReference) {
+					cnrTgNc = x as BarElementReference;
 					if (cnrTgNc != null) {
-                        barEl = cnrTgNc.L;
+                        barEl = cnrTgNc.Element;
                     }
 				}
                 else {
@@ -558,7 +554,7 @@ namespace DortaRo.Elements.BarTools
                 }
 			}
 			catch (Exception ex) {
-				Logging.Log(this, 5999, ex, LoggingType.Warning);
+				Logging.Log(this, A.VN.L(5999), ex, LoggingType.Warning);
                 this.surfaceNode.ClearGeometry();
 			}
 		}
@@ -658,7 +654,7 @@ namespace DortaRo.Elements.BarTools
                 }
 			}
 			catch (Exception ex) {
-				Logging.Log(this, 6048, ex, LoggingType.Warning);
+				Logging.Log(this, A.VN.L(6048), ex, LoggingType.Warning);
 			}
 		}
 
@@ -738,22 +734,22 @@ namespace DortaRo.Elements.BarTools
                 foreach (object x in this.theObjects) {
 
 				    BarNcBaseElement barEl = null;
-				    A_TargetNc tgNc = null;
-				    CornerTargetNc cnrTgNc = null;
+				    BarElementHolder tgNc = null;
+				    BarElementReference cnrTgNc = null;
 
 				    if (x is BarNcBaseElement) {
 					    barEl = x as BarNcBaseElement;
 				    }
-				    else if (x is A_TargetNc) {
-					    tgNc = x as A_TargetNc;
+				    else if (x is BarElementHolder) {
+					    tgNc = x as BarElementHolder;
 					    if (tgNc != null) {
-	                        barEl = tgNc.L;
+	                        barEl = tgNc.Element;
                         }
 				    }
-				    else if (x is CornerTargetNc) {
-					    cnrTgNc = x as CornerTargetNc;
+				    else if (x is BarElementReference) {
+					    cnrTgNc = x as BarElementReference;
 					    if (cnrTgNc != null) {
-                            barEl = cnrTgNc.L;
+                            barEl = cnrTgNc.Element;
                             margin = 0;
                         }
 				    }
@@ -885,7 +881,7 @@ namespace DortaRo.Elements.BarTools
                 }
 			}
 			catch (Exception ex) {
-				Logging.Log(this, 6081, ex, LoggingType.Warning);
+				Logging.Log(this, A.VN.L(6081), ex, LoggingType.Warning);
 			}
         }
 
@@ -954,7 +950,7 @@ namespace DortaRo.Elements.BarTools
 				}
 			}
 			catch (Exception ex) {
-				Logging.Log(this, 6102, ex, LoggingType.Warning);
+				Logging.Log(this, A.VN.L(6102), ex, LoggingType.Warning);
                 this.planeNode.ClearGeometry();
 			}
 		}
@@ -970,7 +966,7 @@ namespace DortaRo.Elements.BarTools
 				}
 			}
 			catch (Exception ex) {
-				Logging.Log(this, 6139, ex, LoggingType.Warning);
+				Logging.Log(this, A.VN.L(6139), ex, LoggingType.Warning);
                 this.planeNode.ClearGeometry();
 			}
 		}
@@ -1072,11 +1068,11 @@ namespace DortaRo.Elements.BarTools
 
 
 		/// <summary>
-		/// Corner targets are removed only if CornerTargetNc derives from A_TargetNc.
+		/// Corner targets are removed only if BarElementReference derives from BarElementHolder.
 		/// </summary>
 		public void ClearTargetBars()
 		{
-			this.ClearTypedObjects(typeof(A_TargetNc));
+			this.ClearTypedObjects(typeof(BarElementHolder));
 		}
 
 		public void ClearBars()
@@ -1117,7 +1113,7 @@ namespace DortaRo.Elements.BarTools
 			int i = this.theObjects.Add(Bar);
 		}
 
-		internal void AddTarget(A_TargetNc target)
+		internal void AddTarget(BarElementHolder target)
 		{
 			int i = this.theObjects.Add(target);
 		}

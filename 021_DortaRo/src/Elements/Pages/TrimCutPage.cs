@@ -10,14 +10,10 @@ using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
 
 using Brivelin.CyAEC;
-using Brivelin.CyAEC.Rooms;
 using Brivelin.CyAEC.Elements;
-using Brivelin.CyAEC.Elements.Base;
-using Brivelin.CyAEC.Elements.StandardBuildingElements;
 using Brivelin.AECPlus;
 using DortaRo.Elements;
 using DortaRo.Elements.Edit;
-using Brivelin.MeltaBex.Base;
 using Brivelin.MeltaBex.Geometry;
 using Brivelin.MeltaBex;
 using DortaRo.Elements.BarTools;
@@ -66,10 +62,10 @@ namespace DortaRo.Elements.Pages
         protected override UpdateDialogDataResult UpdateDialogData(bool updateDialogData)
         {
             if (this.updatingDialogData)
-                return UpdateDialogDataResult.Nothing;
+                return UpdateDialogDataResult.NoOperation;
             TrimCutProperties properties = Data as TrimCutProperties;
             if (null == properties)
-                return UpdateDialogDataResult.FailedNoData;
+                return UpdateDialogDataResult.DataTypeInvalid;
             this.UpdateChangeCutingSideVisibility(properties);
             UpdateDialogDataResult result;
             if (!updateDialogData)
@@ -79,13 +75,13 @@ namespace DortaRo.Elements.Pages
                 this.numericDistance.Value = properties.Distance;
                 ultraCheckEditorChangeCutingSide.Checked
                      = properties.ChangeCutingSide;
-                result = UpdateDialogDataResult.Success;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
                 properties.Distance = this.numericDistance.Value;
                 properties.ChangeCutingSide = ultraCheckEditorChangeCutingSide.Checked;
-                result = UpdateDialogDataResult.UpdateSucceeded;
+                result = UpdateDialogDataResult.DataValidated;
             }
 
             /* Remove */
@@ -224,7 +220,7 @@ namespace DortaRo.Elements.Pages
             this.numericDistance.MinValue = -9999;
             this.numericDistance.Name = "numericDistance";
             this.numericDistance.Value = 1;
-            this.numericDistance.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Distance;
+            this.numericDistance.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             // 
             // ultraCheckEditorChangeCutingSide
             // 

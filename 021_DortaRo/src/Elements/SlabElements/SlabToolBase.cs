@@ -38,7 +38,7 @@ namespace DortaRo.Elements.SlabElements
         BasePropertiesCollList defaultProps = new BasePropertiesCollList();
      
         public SlabToolBase(Document doc, BFoil foil, String undoText)
-            : base(doc, foil, undoText, null, Tool.ExclusiveMode.ExclusiveBoth, ToolPolygon.PolyType.Polygon)
+            : base(doc, foil, undoText, null, Tool.ExclusiveMode.Exclusive, ToolPolygon.PolyType.Closed)
         {
             this.restrictToWorkingPlane = false;
             this.referencePlane = null;
@@ -264,7 +264,7 @@ namespace DortaRo.Elements.SlabElements
                 if (Poly.Points.Count > 2)
                 {
                     CreateAndInsert();
-                    return Tool.Result.Finish;
+                    return Tool.Result.Done;
                 }
             }
 
@@ -284,7 +284,7 @@ namespace DortaRo.Elements.SlabElements
                     // The first click only fixes the reference plane. In a 2D view it also becomes
                     // the first contour point.
                     SetReferencePlane(point);
-                    UniversalCursor3D.CursorFlags = Cursor3dUniversalFlags.None;
+                    UniversalCursor3D.CursorFlags = Cursor3dUniversalFlags.none;
                     UniversalCursor3D.CursorFlags = Cursor3dUniversalFlags.crosswire;
 
                     if ((this.CurrentViewMap as ViewMap2D) != null)
@@ -333,19 +333,19 @@ namespace DortaRo.Elements.SlabElements
                     SetTargetPoint(this.CurrentViewMap as ViewMapGeo);
 
                     P1 = new Vector3(targetPoint);
-                    UniversalCursor3D.CursorFlags = Cursor3dUniversalFlags.None;
+                    UniversalCursor3D.CursorFlags = Cursor3dUniversalFlags.none;
                     UniversalCursor3D.CursorFlags = Cursor3dUniversalFlags.crosswire | Cursor3dUniversalFlags.polygon | Cursor3dUniversalFlags.crossWireBoxWithoutCoordinateSymbol;
 
 
                 }
 
-                return Tool.Result.Continue;
+                return Tool.Result.GoOn;
 
             }
             catch (Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Tool.Result.Error;
+                return Tool.Result.Abort;
             }
         }
 
@@ -360,12 +360,12 @@ namespace DortaRo.Elements.SlabElements
 
             // A Finish from the base key handling, such as Enter, inserts the slab and restarts
             // the tool.
-            if (retValue == Tool.Result.Finish)
+            if (retValue == Tool.Result.Done)
             {
                 CreateAndInsert();
                 retValue = this.ResetTool();
             }
-            else if (retValue == Tool.Result.Error)
+            else if (retValue == Tool.Result.Abort)
             {
                 this.Poly.Points.Clear();
                 return retValue;
@@ -377,7 +377,7 @@ namespace DortaRo.Elements.SlabElements
 
                 // Escape ends the tool without inserting anything.
                 if (e.KeyCode == Keys.Escape)
-                    return Tool.Result.Finish;
+                    return Tool.Result.Done;
 
                 // ChangeCursorStyle
                 if ((this.Count > 0))

@@ -1,9 +1,8 @@
 using System.Windows.Forms;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
-using Brivelin.CyNcStruct.CadParas;
 using Brivelin.CyNcStruct.Solids;
-using static Brivelin.AECPlus.A;
+using SL = A.SL;
 
 namespace Brivelin.AECPlus.NcStruct.CAM.HouseLapJoints
 {
