@@ -23,18 +23,15 @@ namespace Brivelin.CyGUI.Base
         ShowInitially      = 0x1000,
         AutoInitialize     = 0x2000,
         IsNonModalDialog   = 0x4000,
-<<<<<<< HEAD
         // Named by the main program's views (008).
         DisableUseGuidForStorage = 0x8000,
         ShowMessageForGuid = 0x10000,
         Modal              = 0x20000,
-        Snap               = 0x40000
-=======
+        Snap               = 0x40000,
         // names of other versions the 013 files use: same-meaning values, the rest added at the end.
-        CloseOnClose = 0x8000,
-        CloseOnEsc = 0x10000,
-        FinishOnCancel = 0x20000,
-        FinishOnOK = 0x40000
->>>>>>> wip-013w
+        CloseOnClose = 0x80000,
+        CloseOnEsc = 0x100000,
+        FinishOnCancel = 0x200000,
+        FinishOnOK = 0x400000
     };
 }
