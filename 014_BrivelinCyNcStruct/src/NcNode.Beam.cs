@@ -2,6 +2,10 @@ namespace Brivelin.CyNcStruct
 {
     using System;
     using Brivelin.CyMath;
+    using Brivelin.CyMath.Collections;
+    using Brivelin.CyMath.Geo2D;
+    using Brivelin.CyMath.Geo3D;
+    using Brivelin.CySolid;
     using Brivelin.CyNcStruct.Lib3D;
     using Brivelin.CyNcStruct.Solids;
     using Brivelin.PrilaZo;
@@ -51,6 +55,73 @@ namespace Brivelin.CyNcStruct
                 brick.MaterialID = matID;
                 brick.Movements.Add(new NcMovementTranslation(new Vector3(0.5 * length, 0.0, 0.0) + PostureOffset(posture, width, height)));
                 node.Solids.Add(brick);
+                return this.AddClient(node);
+            }
+            catch (Exception LogE)
+            {
+                Logging.Log(this, LogE.StackTrace);
+            }
+            return null;
+        }
+
+        /// <summary>
+        /// Balken aus dem Querschnitt cross (in y, z seines Systems), von Punkt zu Punkt der Bahn
+        /// points (Welt) gezogen; das System ist matrix (x längs des Balkens der Länge length), der
+        /// Querschnitt steht in seiner y-z-Ebene.
+        /// </summary>
+        public NcNode CreateBeamNode(bool withBeams, string name, Matrix34 matrix, double length, Vector3List points, Poly2 cross, int matID)
+        {
+            Matrix34 toLocal = Matrix34.Invert(matrix);
+            Vector3List local = new Vector3List();
+            foreach (Vector3 p in points) local.Add(toLocal.MultPoint(p));
+            return CreateSweptBeam(name, matrix, local, cross, null, matID);
+        }
+
+        /// <summary>
+        /// Balken aus dem Querschnitt cross längs der Bahn points (Welt); der Querschnitt steht
+        /// senkrecht zur Grundrissrichtung von axis (y waagrecht quer, z nach oben).
+        /// </summary>
+        public NcNode CreateBeamNode(bool withBeams, string name, RayXYZ axis, Vector3List points, Poly2 cross, int matID)
+        {
+            Vector3 dir = new Vector3(axis.Dir.x, axis.Dir.y, 0.0);
+            Matrix34 frame = dir.Length < 1e-9 ? new Matrix34() : Matrix34.FromTwoPoints(new Vector3(0, 0, 0), dir);
+            return CreateSweptBeam(name, null, points, cross, frame, matID);
+        }
+
+        /// <summary>
+        /// Balken aus dem Querschnitt cross längs der Bahn points (Welt), der Querschnitt an jedem
+        /// Stück senkrecht zu ihm.
+        /// </summary>
+        public NcNode CreateBeamNode(bool endLogicalNode, string name, Vector3List points, Poly2 cross, int matID)
+        {
+            return CreateSweptBeam(name, null, points, cross, null, matID);
+        }
+
+        // Ein Stück (SolidFix) je Bahnabschnitt: der Querschnitt in der y-z-Ebene von frame (ohne
+        // frame: das System des Abschnitts), an den Anfangspunkt gesetzt und zum Endpunkt gezogen.
+        private NcNode CreateSweptBeam(string name, Matrix34 placement, Vector3List points, Poly2 cross, Matrix34 frame, int matID)
+        {
+            try
+            {
+                if (points == null || points.Count < 2 || cross == null || cross.Points.Count < 3) return null;
+                NcNode node = new NcNode(this);
+                node.Name = name;
+                node.MaterialID = matID;
+                if (placement != null) node.Movements.Add(new NcMovementMatrix(placement));
+                for (int i = 0; i + 1 < points.Count; i++)
+                {
+                    Vector3 a = points[i], b = points[i + 1];
+                    if ((b - a).Length < 1e-9) continue;
+                    Matrix34 m = frame != null ? new Matrix34(frame) : Matrix34.FromTwoPoints(new Vector3(0, 0, 0), b - a);
+                    m = m * Matrix34.Translation(a.x, a.y, a.z);
+                    Poly3 section = new Poly3();
+                    foreach (Vector2 v in cross.Points) section.Points.Add(m.MultPoint(0.0, v.x, v.y));
+                    Solid piece = new Solid();
+                    piece.Sweep(section, b - a, matID, matID, matID);
+                    SolidFix fix = new SolidFix(node, name, piece);
+                    fix.MaterialID = matID;
+                    node.Solids.Add(fix);
+                }
                 return this.AddClient(node);
             }
             catch (Exception LogE)

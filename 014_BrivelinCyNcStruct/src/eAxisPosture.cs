@@ -23,6 +23,8 @@ namespace Brivelin.CyNcStruct
         /// <summary>Die Achse liegt in der Mitte des Querschnitts.</summary>
         eXPos = 5,
         /// <summary>Die Achse liegt mittig auf der Unterseite (Bretter, die auf ihr liegen).</summary>
-        XL = 6
+        XL = 6,
+        /// <summary>Die Achse liegt in der Mitte des Querschnitts.</summary>
+        eInTrivial = 7
     }
 }

@@ -72,6 +72,14 @@ namespace GarmeZo
     }
 
     /// <summary>
+    /// The edge at the given point index (the point itself); null where the point is no edge.
+    /// </summary>
+    public new GarmeZoEdge GetEdge(int index)
+    {
+      return (this.Points[index] as GarmeZoEdge);
+    }
+
+    /// <summary>
     /// Info of the edge at the given point index; null where the point is no edge.
     /// </summary>
     public GarmeZoEdgeInfo GetEdgeInfo(int index)

@@ -19,7 +19,8 @@ namespace Brivelin.CyMath.Geo2D
 			InsideObject,
 			InsideSubject,
 			/// <summary>The intersection lies within both lines (InsideBoth).</summary>
-			LinesIntersect = InsideBoth
+			LinesIntersect = InsideBoth,
+			eIntersecting = InsideBoth
 		}
 
 		public Vector2 p1;

@@ -380,6 +380,90 @@ namespace Brivelin.CyAEC.Elements.Roof
         }
 
         /// <summary>
+        /// The outline around a roof window for the timber replacement: here the window's hole in
+        /// the crease's surfaces, taken through MInv (world to crease) and then M where given.
+        /// Null if the crease has no such hole.
+        /// </summary>
+        public virtual Poly3 GetReplacementPoly(Matrix34 M, Matrix34 MInv, BaseRoofWindow win)
+        {
+            if (mCreaseReference == null || win == null)
+            {
+                return null;
+            }
+            for (int i = 0; i < mCreaseReference.GetSurfaceCount(); i++)
+            {
+                GarmeZoSurface surface = mCreaseReference.GetSurface(i);
+                if (surface == null || surface.Holes == null)
+                {
+                    continue;
+                }
+                foreach (Poly3 hole in surface.Holes)
+                {
+                    C1Poly3W tagged = hole as C1Poly3W;
+                    if (tagged == null || tagged.Tag != win)
+                    {
+                        continue;
+                    }
+                    Poly3 poly = new Poly3(hole);
+                    if (MInv != null)
+                    {
+                        poly.Transform(new Matrix4(MInv));
+                    }
+                    if (M != null)
+                    {
+                        poly.Transform(new Matrix4(M));
+                    }
+                    return poly;
+                }
+            }
+            return null;
+        }
+
+        /// <summary>
+        /// The saw planes of the rafter heads at the eaves by the rafter's first cut type, in world
+        /// directions: the normal of the head plane (pointing out of the roof), and for cuts of two
+        /// planes the offset from the first plane's point to the second's and the second normal
+        /// (else null). No cut: square to the rafter; vertical; horizontal; pointed and rhombus
+        /// cuts: vertical down to half the rafter height, then horizontal.
+        /// </summary>
+        public bool GetRafterHeadPlaneDirs(out Vector3 headNormal, out Vector3 offset, out Vector3 secondNormal)
+        {
+            headNormal = offset = secondNormal = null;
+            Matrix34 matrix = GetMatrix();
+            if (matrix == null || Rafter == null)
+            {
+                return false;
+            }
+            Vector3 down = Vector3.Normalize(matrix.MultNormalNotNormalize(new Vector3(0.0, -1.0, 0.0)));
+            Vector3 outward = Vector3.Normalize(new Vector3(down.x, down.y, 0.0));
+            offset = new Vector3(0.0, 0.0, 0.0);
+            switch (Rafter.CutType1)
+            {
+                case eRafterCutType.eNoCut:
+                    headNormal = down;
+                    break;
+                case eRafterCutType.eHorizontal:
+                    headNormal = new Vector3(0.0, 0.0, -1.0);
+                    break;
+                case eRafterCutType.ePointedBoth:
+                case eRafterCutType.ePointedUp:
+                case eRafterCutType.ePointedDown:
+                case eRafterCutType.eRombusBoth:
+                case eRafterCutType.eRombusVariableBig:
+                case eRafterCutType.eRombusVariableMedium:
+                case eRafterCutType.eRombusVariableSmall:
+                    headNormal = outward;
+                    offset = Vector3.Normalize(matrix.MultNormalNotNormalize(new Vector3(0.0, 0.0, -1.0))) * (0.5 * GetWoodDimension(RoofComponentType.Rafter, true));
+                    secondNormal = new Vector3(0.0, 0.0, -1.0);
+                    break;
+                default:
+                    headNormal = outward;
+                    break;
+            }
+            return true;
+        }
+
+        /// <summary>
         /// The roof windows placed in this crease; null until the first is placed.
         /// </summary>
         public BaseObjectCollList RoofWindowList
