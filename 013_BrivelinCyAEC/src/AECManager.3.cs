@@ -690,12 +690,12 @@ namespace Brivelin.CyAEC
         private static void AddWallToLayout(BEnvironment env, BaseWall wall, bool withIntersection, bool withCreateRooms, bool updateCeiling, BStory story)
         {
             //collect the wall for a later calculation
-            if (!q)
+            if (!clippingWallAndCreateRooms)
             {
                 // While q is false the wall is only queued once in u and processed later. Nothing
                 // is intersected.
-                if (!u.Contains(wall))
-                    u.Add(wall);
+                if (!deletedObjects.Contains(wall))
+                    deletedObjects.Add(wall);
                 return;
             }
 
@@ -757,14 +757,14 @@ namespace Brivelin.CyAEC
 
             // When q is set, the whole story plan is recalculated right away with null as
             // wallsToIntersect. Otherwise the wall is queued once in u.
-            if (q)
+            if (clippingWallAndCreateRooms)
             {
                 MeCalculateGroundPlan(story, true, null);
                 return;
             }
 
-            if (!u.Contains(wall))
-                u.Add(wall);
+            if (!deletedObjects.Contains(wall))
+                deletedObjects.Add(wall);
         }
 
         #endregion	

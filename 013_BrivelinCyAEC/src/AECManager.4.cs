@@ -42,7 +42,7 @@ namespace Brivelin.CyAEC {
           UpdateRooms(pWall);
         }
 
-        if (o == true)
+        if (clipping == true)
         {
           BaseObjectCollList walls          = new BaseObjectCollList();
           walls.Add(pWall);
@@ -246,11 +246,11 @@ namespace Brivelin.CyAEC {
 
       // When q is false the wall is only queued in u, once, and the rest of the post-processing is
       // deferred.
-      if (q == false)
+      if (clippingWallAndCreateRooms == false)
       {
-        if (u.Contains(pWall) == false)
+        if (deletedObjects.Contains(pWall) == false)
         {
-          u.Add(pWall);
+          deletedObjects.Add(pWall);
         }
 
         return;
@@ -263,7 +263,7 @@ namespace Brivelin.CyAEC {
           UpdateRooms(pWall);
         }
 
-        if (o == true)
+        if (clipping == true)
         {
           BaseObjectCollList walls          = new BaseObjectCollList();
           walls.Add(pWall);
@@ -422,7 +422,7 @@ namespace Brivelin.CyAEC {
     /// </summary>
     private static void RelationUpdate(CyAEC.Model.BEnvironment pEnv, BStory pStory, BaseObjectCollList pWalls)
     {
-      if (o == true)
+      if (clipping == true)
       {
         BaseObjectCollList storeyBearers    = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pStory, true);
         BaseObjectCollList roofs            = pEnv.GetObjects(ObjectSearchScope.Document, null, typeof(CyAEC.Elements.BaseRoof), true);
@@ -535,7 +535,7 @@ namespace Brivelin.CyAEC {
     private static void ClipBearers(CyAEC.Model.BEnvironment pEnv, CyAEC.Elements.BaseBearer pBearer)
     {
       if (pBearer == null) return;
-      if (o == false) return;
+      if (clipping == false) return;
 
       BStory                          story               = AECManager.GetStoryFromFoil(pBearer.Document, pBearer.Foil);
       BaseObjectCollList              collection          = new BaseObjectCollList();
@@ -569,7 +569,7 @@ namespace Brivelin.CyAEC {
     private static void ClipBearers(CyAEC.Model.BEnvironment pEnv, BaseBearer pBearer, BFoil pFoil)
     {
       if (pBearer == null) return;
-      if (o == false) return;
+      if (clipping == false) return;
       if (pFoil == null) return;
 
 
@@ -594,7 +594,7 @@ namespace Brivelin.CyAEC {
     private static void MoveBearer(CyAEC.Model.BEnvironment pEnv, CyAEC.Elements.BaseBearer pBearer)
     {
       if (pBearer == null) return;
-      if (o == false) return;
+      if (clipping == false) return;
 
       pEnv.Document.ViewManRemove(pBearer, false);
 

@@ -239,7 +239,7 @@ namespace Brivelin.CyAEC
             if (obj == null)
                 return;
             // Each entry point does nothing unless the switch tested here is on.
-            if (!o)
+            if (!clipping)
                 return;
             // The storey is taken from the floor's foil. Supports and upstand bearers are searched
             // in that storey only, while chimneys are gathered from the whole document.
@@ -262,7 +262,7 @@ namespace Brivelin.CyAEC
         {
             if (obj == null)
                 return;
-            if (!o)
+            if (!clipping)
                 return;
             BStory st = GetStoryFromFoil(obj.Document, obj.Foil);
             BaseObjectCollList toClipObject = new BaseObjectCollList();
@@ -290,7 +290,7 @@ namespace Brivelin.CyAEC
         {
             if (obj == null)
                 return;
-            if (!o)
+            if (!clipping)
                 return;
             BStory st = GetStoryFromFoil(obj.Document, obj.Foil);
             // A stair with an aperture only triggers a ceiling update of its storey. No clipping
@@ -302,7 +302,7 @@ namespace Brivelin.CyAEC
         {
             if (obj == null)
                 return;
-            if (!o)
+            if (!clipping)
                 return;
             if (foil == null)
                 return;
@@ -458,7 +458,7 @@ namespace Brivelin.CyAEC
         {
             if (obj == null)
                 return;
-            if (!o)
+            if (!clipping)
                 return;
             BStory st = GetStoryFromFoil(obj.Document, obj.Foil);
             BaseObjectCollList toClipSup = new BaseObjectCollList();
@@ -487,7 +487,7 @@ namespace Brivelin.CyAEC
         {
             if (obj == null)
                 return;
-            if (!o)
+            if (!clipping)
                 return;
             // This overload returns early when the foil is null or has no storey. The following
             // call still runs in that case.

@@ -104,7 +104,7 @@ namespace Brivelin.CyAEC
         {
             if (chim != null)
             {
-                if (o)
+                if (clipping)
                 {
                     BStory StoreyFromFoil = GetStoryFromFoil(chim.Document, chim.Foil);
                     BaseObjectCollList refObjects = new BaseObjectCollList();
@@ -216,7 +216,7 @@ namespace Brivelin.CyAEC
         {
             if (chim != null)
             {
-                if (o)
+                if (clipping)
                 {
                     BaseObjectCollList solidsToClipAgainst = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseChimney));
                     // The chimney being edited is removed from the list of other chimneys, so it
@@ -248,7 +248,7 @@ namespace Brivelin.CyAEC
         {
             if (chim != null)
             {
-                if (o)
+                if (clipping)
                 {
                     // Claddings are processed before chimneys for the same chimney.
                     ClipCladdings(environment, chim);

@@ -25,7 +25,7 @@ namespace Brivelin.CyAEC
             {
                 return;
             }
-            if (!o)
+            if (!clipping)
             {
                 return;
             }
@@ -424,7 +424,7 @@ namespace Brivelin.CyAEC
 
                 // YL runs before any subtraction, so every Difference below works on the solid as
                 // it stands after this call.
-                iRoom.YL();
+                iRoom.CreateDependentObjects();
 
                 BStory pStory = GetStoryFromFoil(iRoom.Document, iRoom.Foil);
 

@@ -35,7 +35,7 @@ namespace Brivelin.CyAEC
     /// </summary>
     private static void UpdateExtentsModell(BEnvironment Environment, BStory StoryMussAlleSchraegenSchneiden)
     {
-      if (!o)
+      if (!clipping)
       {
         return;
       }    
@@ -82,7 +82,7 @@ namespace Brivelin.CyAEC
     /// </summary>
     private static void UpdateSolidsModell(BEnvironment Environment, BaseObjectCollList PllObjToCutList, ObjectSearchScope SearchScope, AECElement Element)
     {
-      if (!o)
+      if (!clipping)
       {
         return;
       }

@@ -154,6 +154,8 @@ namespace Brivelin.CyAEC
 
         private static BaseObjectCollList deletedObjects = new BaseObjectCollList();
         private static bool clippingWallAndRelativeElementsDebug = false;
+        // set when a removal switched wall and room clipping off, so that its after-handler switches it on again
+        internal static bool v;
 
         internal static BaseObjectCollList collectedObjects = new BaseObjectCollList();
 

@@ -23,6 +23,7 @@ using Brivelin.CyAEC.Elements.Floor;
 using Brivelin.CyAEC.Elements.Energy.Enev;
 using Brivelin.CyAEC.Model;
 using Brivelin.MeltaBex.Public;
+using WindingRule = Brivelin.CyMath.Util.WindingRule;
 
 namespace Brivelin.CyAEC.Elements
 {

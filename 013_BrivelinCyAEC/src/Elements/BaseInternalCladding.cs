@@ -19,6 +19,7 @@ using Brivelin.CyAEC.Materials;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyAEC.Elements.Layer;
 using Brivelin.CyAEC.Elements.InternalCladding;
+using WindingRule = Brivelin.CyMath.Util.WindingRule;
 
 #endregion
 
@@ -314,7 +315,7 @@ namespace Brivelin.CyAEC.Elements
                 if (room.Cladding != null)
                     room = null;
                 else
-                    room.YL(this);
+                    room.SetCladding(this);
             }
 
 			// update visu materials
@@ -418,7 +419,7 @@ namespace Brivelin.CyAEC.Elements
 				int v4 = poly.Points.Add(new Vector3(poly2.Points[i], top));
 				int polyIndex = polyList.Add(poly);
 			}
-			poly2.Winding = WindingRule.Counterclockwise;
+			poly2.Winding = WindingRule.CounterClockwise;
 			int pB = polyList.Add(new Poly3(poly2, bottom));
 
 			// create actual solid

@@ -565,7 +565,7 @@ namespace Brivelin.CyAEC.Elements
 					{
 						if(opProps != null && opProps.RabbetType == RabbetType.Outside)
 						{
-							opProps.YL(retval);
+							opProps.ApplyRabbet2D(retval);
 						}
 						break;
 					}
@@ -573,7 +573,7 @@ namespace Brivelin.CyAEC.Elements
 					{
 						if(opProps != null && opProps.RabbetType == RabbetType.Inside)
 						{
-							opProps.YL(retval);
+							opProps.ApplyRabbet2D(retval);
 						}
 						break;
 					}
@@ -663,7 +663,7 @@ namespace Brivelin.CyAEC.Elements
 				}
 			}
 			retval.Closed = true;
-			opProps.YL(retval);
+			opProps.ApplyMitre3D(retval);
 			return retval;
 		}
 		/// <summary>
@@ -1119,7 +1119,7 @@ namespace Brivelin.CyAEC.Elements
 				{
 					// set the minimum height of the opening at the bottom to a constant so that all openings
 					// are well connected to the floor
-					OpeningObjectProperties.YL(efPoly2 , 0.01);
+					OpeningObjectProperties.EnlargeOpeningPolygon(efPoly2 , 0.01);
 				}
 			}
 			Poly2 flipped2DPoly = (Poly2) efPoly2.Clone();
@@ -1137,8 +1137,8 @@ namespace Brivelin.CyAEC.Elements
 			}
 			if(ops != null) 
 			{
-				ops.YL(this);            
-				ops.YL(this.parentDepth);
+				ops.ApplyLayerInfo(this);            
+				ops.ApplyDepthLimit(this.parentDepth);
 			}
 			Solid retval = new Solid();			
 			if(ops == null || ops.RabbetType == RabbetType.None)
@@ -1177,7 +1177,7 @@ namespace Brivelin.CyAEC.Elements
 					{
 						localCCWRoofSlope = roofWindow.ParentRoofCrease.Pitch;
 					}
-					rwProps.YL(ssPoly2 , shiftedContourDepth , localCCWRoofSlope);
+					rwProps.UpdateReveals(ssPoly2 , shiftedContourDepth , localCCWRoofSlope);
 					if(!this.refNormalRotation.NearZero())
 					{
 						ssPoly2.Rotate(this.refNormalRotation);
@@ -1218,8 +1218,8 @@ namespace Brivelin.CyAEC.Elements
 						Poly2 ssPoly2Opposite = (Poly2) efPoly2.Clone();
 						double depthShift = ops.RabbetDepth + this.solidDeeperOutside;
 						if(useSolidOverlap) depthShift += 0.01;
-						ops.YL(ssPoly2 ,          true , depthShift , newFacetHeight);
-						ops.YL(ssPoly2Opposite , false , depthShift , newFacetHeight);
+						ops.ApplyMitre2D(ssPoly2 ,          true , depthShift , newFacetHeight);
+						ops.ApplyMitre2D(ssPoly2Opposite , false , depthShift , newFacetHeight);
 						if(!this.refNormalRotation.NearZero())
 						{
 							ssPoly2.Rotate(this.refNormalRotation);
@@ -1249,7 +1249,7 @@ namespace Brivelin.CyAEC.Elements
 				retval.Translate(0 , parentUpShift , 0);
 				Solid subSolid = new Solid();
 				flipped2DPoly = (Poly2) efPoly2.Clone();
-				ops.YL(flipped2DPoly);
+				ops.ApplyRabbet2D(flipped2DPoly);
 				if(!this.refNormalRotation.NearZero())
 				{
 					flipped2DPoly.Rotate(this.refNormalRotation);
@@ -1271,7 +1271,7 @@ namespace Brivelin.CyAEC.Elements
 				retval.Translate(0 , parentUpShift , 0);
 				Solid subSolid = new Solid();
 				flipped2DPoly = (Poly2) efPoly2.Clone();
-				ops.YL(flipped2DPoly);
+				ops.ApplyRabbet2D(flipped2DPoly);
 				if(!this.refNormalRotation.NearZero())
 				{
 					flipped2DPoly.Rotate(this.refNormalRotation);

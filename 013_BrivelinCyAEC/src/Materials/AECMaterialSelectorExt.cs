@@ -524,7 +524,7 @@ namespace Brivelin.CyAEC.Materials
                         // the recent list points to.
                         AECMaterial material = (AECMaterial)materialStringEntry.Material.Clone();
                         material.LoadVisuMaterial();
-                        material.YL(visuMaterialIndex);
+                        material.SetVisuMaterialIndex(visuMaterialIndex);
                         this.m_MaterialList[this.m_MaterialIndex] = material;
                         this.m_EntryLabel.Text = material.Name;
                         this.m_UserMaterialPopupControlContainer.Close();
@@ -802,7 +802,7 @@ namespace Brivelin.CyAEC.Materials
                     // from its name.
                     material.Name = AECMaterialDatabase.StripPrefix(material.Name);
                     material.LoadVisuMaterial();
-                    material.YL(visuMaterialIndex);
+                    material.SetVisuMaterialIndex(visuMaterialIndex);
                     this.m_MaterialList[this.m_MaterialIndex] = material;
                     this.m_EntryLabel.Text = material.Name;
                     this.m_SelectedNode = this.m_TreeView.SelectedNode;

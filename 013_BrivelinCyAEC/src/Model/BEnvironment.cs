@@ -538,6 +538,14 @@ namespace Brivelin.CyAEC.Model
 		}
 
 
+		// get/set RebuildMode: the AEC manager's updates keep it and set it back when they are done
+		public bool RebuildMode { get; set; }
+
+
+		// get/set ChangedStory: the storey the last change was made on (none after a full clipping update)
+		public BStory ChangedStory { get; set; }
+
+
 		// GetObjectData
 		// Serialization method
 		public override void GetObjectData(SerializationInfo info, StreamingContext context)

@@ -34,6 +34,7 @@ using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyAEC.Elements.Stair;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Materials;
+using WindingRule = Brivelin.CyMath.Util.WindingRule;
 
 namespace Brivelin.CyAEC.Model
 {

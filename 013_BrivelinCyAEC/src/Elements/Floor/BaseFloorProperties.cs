@@ -12,6 +12,7 @@ using Brivelin.PrilaZo.Attributes;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.Preview;
 using Brivelin.CyAEC.Elements.Layer;
+using WindingRule = Brivelin.CyMath.Util.WindingRule;
 
 namespace Brivelin.CyAEC.Elements.Floor
 {
@@ -61,14 +62,14 @@ namespace Brivelin.CyAEC.Elements.Floor
                 polygon.Points.Add(new Vector2(half, -half));
                 polygon.Points.Add(new Vector2(half, half));
                 polygon.Points.Add(new Vector2(-half, half));
-                polygon.Winding = WindingRule.Left;
+                polygon.Winding = WindingRule.CounterClockwise;
             }
             else
             {
                 // The contour is copied so that later edits to the caller's polygon do not change
                 // this floor.
                 polygon = new Poly2(contour);
-                polygon.Winding = WindingRule.Left;
+                polygon.Winding = WindingRule.CounterClockwise;
             }
             level = 0.0;
             thickness = 0.1;

@@ -10,6 +10,7 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
+using WindingRule = Brivelin.CyMath.Util.WindingRule;
 
 namespace Brivelin.CyAEC.Elements.OpeningConstruction
 {

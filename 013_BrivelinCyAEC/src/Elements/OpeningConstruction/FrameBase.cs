@@ -12,6 +12,7 @@ using Brivelin.CySolid;
 using Brivelin.CySolid.Collections;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Collections;
+using WindingRule = Brivelin.CyMath.Util.WindingRule;
 
 namespace Brivelin.CyAEC.Elements.OpeningConstruction
 {

@@ -197,29 +197,29 @@ namespace Brivelin.CyAEC.Elements.Openings
 			// The indexer without a second argument looks the option up without creating it. A
 			// missing option or a null value leaves the field at its current value. A non-null
 			// value of another type makes the unboxing cast throw.
-			CyConfigOption option = category.Options[(object)"width"];
+			CyConfigOption option = category.Options["width"];
 			if (option != null)
 				if (option.Value != null)
 					this.width = (double) option.Value;
 
-			option = category.Options[(object)"depth"];
+			option = category.Options["depth"];
 			if (option != null)
 				if (option.Value != null)
 					this.depth = (double) option.Value;
 
-			option = category.Options[(object)"autoHeight"];
+			option = category.Options["autoHeight"];
 			if (option != null)
 				if (option.Value != null)
 					this.autoHeight = (bool) option.Value;
 
-			option = category.Options[(object)"height"];
+			option = category.Options["height"];
 			if (option != null)
 			{
 				if (option.Value != null)
 					this.height = (double) option.Value;
 			}
 
-			option = category.Options[(object)"parapetHeight"];
+			option = category.Options["parapetHeight"];
 			if (option != null)
 				if (option.Value != null)
 					this.parapetHeight = (double) option.Value;
@@ -243,19 +243,19 @@ namespace Brivelin.CyAEC.Elements.Openings
 
 			// Passing true lets the option be created when it is missing, so the first save also
 			// sets up the keys that ReadDefaults looks for.
-			CyConfigOption option = category.Options[(object)"width", true];
+			CyConfigOption option = category.Options["width", true];
 			if (option != null) option.Value = this.width;
 
-			option = category.Options[(object)"depth", true];
+			option = category.Options["depth", true];
 			if (option != null) option.Value = this.depth;
 
-			option = category.Options[(object)"autoHeight", true];
+			option = category.Options["autoHeight", true];
 			if (option != null) option.Value = this.autoHeight;
 
-			option = category.Options[(object)"height", true];
+			option = category.Options["height", true];
 			if (option != null) option.Value = this.height;
 
-			option = category.Options[(object)"parapetHeight", true];
+			option = category.Options["parapetHeight", true];
 			if (option != null) option.Value = this.parapetHeight;
 
 			// The options set above are only staged. This call writes them out, and its result is

@@ -183,32 +183,32 @@ namespace Brivelin.CyAEC.Elements.Openings
 				return false;
 			}
 
-			CyConfigOption option = category.Options[(object)"doorOverlap"];
+			CyConfigOption option = category.Options["doorOverlap"];
 			if (option != null)
 				if (option.Value != null)
 					this.doorOverlap = (double) option.Value;
 
-			option = category.Options[(object)"doorRebate"];
+			option = category.Options["doorRebate"];
 			if (option != null)
 				if (option.Value != null)
 					this.doorRebate = (double) option.Value;
 
-			option = category.Options[(object)"frameType"];
+			option = category.Options["frameType"];
 			if (option != null)
 				if (option.Value != null)
 					this.frameType = (DoorFrameType) option.Value;
 
-			option = category.Options[(object)"frameWidth"];
+			option = category.Options["frameWidth"];
 			if (option != null)
 				if (option.Value != null)
 					this.frameWidth = (double) option.Value;
 
-			option = category.Options[(object)"frameDepth"];
+			option = category.Options["frameDepth"];
 			if (option != null)
 				if (option.Value != null)
 					this.frameDepth = (double) option.Value;
 
-			option = category.Options[(object)"revealDepth"];
+			option = category.Options["revealDepth"];
 			if (option != null)
 				if (option.Value != null)
 					this.revealDepth = (double) option.Value;
@@ -216,7 +216,7 @@ namespace Brivelin.CyAEC.Elements.Openings
 			// A missing option or a null value resets the frame texture to the identity matrix
 			// instead of keeping the current one. This relies on frameTexTransform being non-null
 			// here.
-			option = category.Options[(object)"frameTexTransform"];
+			option = category.Options["frameTexTransform"];
 			if (option != null)
 			{
 				if (option.Value != null)
@@ -259,25 +259,25 @@ namespace Brivelin.CyAEC.Elements.Openings
 			CyConfigCategory category = eventArgs.ConfigCategory;
 			if (category == null) return false;
 
-			CyConfigOption option = category.Options[(object)"doorOverlap", true];
+			CyConfigOption option = category.Options["doorOverlap", true];
 			if (option != null) option.Value = this.doorOverlap;
 
-			option = category.Options[(object)"doorRebate", true];
+			option = category.Options["doorRebate", true];
 			if (option != null) option.Value = this.doorRebate;
 
-			option = category.Options[(object)"frameType", true];
+			option = category.Options["frameType", true];
 			if (option != null) option.Value = this.frameType;
 
-			option = category.Options[(object)"frameWidth", true];
+			option = category.Options["frameWidth", true];
 			if (option != null) option.Value = this.frameWidth;
 
-			option = category.Options[(object)"frameDepth", true];
+			option = category.Options["frameDepth", true];
 			if (option != null) option.Value = this.frameDepth;
 
-			option = category.Options[(object)"revealDepth", true];
+			option = category.Options["revealDepth", true];
 			if (option != null) option.Value = this.revealDepth;
 
-			option = category.Options[(object)"frameTexTransform", true];
+			option = category.Options["frameTexTransform", true];
 			// Only the matrix is stored, which matches what ReadDefaults reads back into the
 			// existing transform.
 			if (option != null) option.Value = this.frameTexTransform.Matrix;

@@ -209,27 +209,27 @@ namespace Brivelin.CyAEC.Elements.Openings
 
 			// A missing option or a null value keeps the current value. The stored value is cast
 			// straight to the enum.
-			CyConfigOption option = category.Options[(object)"holeType"];
+			CyConfigOption option = category.Options["holeType"];
 			if (option != null)
 				if (option.Value != null)
 					this.holeType = (HoleType) option.Value;
 
-			option = category.Options[(object)"contourType"];
+			option = category.Options["contourType"];
 			if (option != null)
 				if (option.Value != null)
 					this.contourType = (BaseHoleProperties.ContourType) option.Value;
 
-			option = category.Options[(object)"width"];
+			option = category.Options["width"];
 			if (option != null)
 				if (option.Value != null)
 					this.width = (double) option.Value;
 
-			option = category.Options[(object)"height"];
+			option = category.Options["height"];
 			if (option != null)
 				if (option.Value != null)
 					this.height = (double) option.Value;
 
-			option = category.Options[(object)"parapetHeight"];
+			option = category.Options["parapetHeight"];
 			if (option != null)
 				if (option.Value != null)
 					this.parapetHeight = (double) option.Value;
@@ -250,21 +250,21 @@ namespace Brivelin.CyAEC.Elements.Openings
 			CyConfigCategory category = eventArgs.ConfigCategory;
 			if (category == null) return false;
 
-			CyConfigOption option = category.Options[(object)"holeType", true];
+			CyConfigOption option = category.Options["holeType", true];
 			// The enums are saved as int, and ReadDefaults casts the stored value straight back to
 			// the enum type.
 			if (option != null) option.Value = (int) this.holeType;
 
-			option = category.Options[(object)"contourType", true];
+			option = category.Options["contourType", true];
 			if (option != null) option.Value = (int) this.contourType;
 
-			option = category.Options[(object)"width", true];
+			option = category.Options["width", true];
 			if (option != null) option.Value = this.width;
 
-			option = category.Options[(object)"height", true];
+			option = category.Options["height", true];
 			if (option != null) option.Value = this.height;
 
-			option = category.Options[(object)"parapetHeight", true];
+			option = category.Options["parapetHeight", true];
 			if (option != null) option.Value = this.parapetHeight;
 
 			// Persisting the configuration saves the staged options. A failure to save is returned

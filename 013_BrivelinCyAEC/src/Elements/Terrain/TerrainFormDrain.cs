@@ -305,26 +305,26 @@ namespace Brivelin.CyAEC.Elements.Terrain
 				int n;
 				Vector3 p1=this.heightPoints[i*heightPointsPerRow].Position;
 
-				n=bIGeometry.AddVertex(p1.x, p1.y, d2, 0.0, 0.0, 0.0, p1.x, d2);
+				bIGeometry.AddVertex(p1.x, p1.y, d2, 0.0, 0.0, 0.0, p1.x, d2);
 				
 				Vector3 p2=this.heightPoints[(i+1)*heightPointsPerRow].Position;
-				n=bIGeometry.AddVertex(p2.x, p2.y, d2, 0.0, 0.0, 0.0, p2.x, d2);
+				bIGeometry.AddVertex(p2.x, p2.y, d2, 0.0, 0.0, 0.0, p2.x, d2);
 				
-				n=bIGeometry.AddVertex(p2.x, p2.y, topLevel, 0.0, 0.0, 0.0, p2.x, topLevel);
+				bIGeometry.AddVertex(p2.x, p2.y, topLevel, 0.0, 0.0, 0.0, p2.x, topLevel);
 				
-				n=bIGeometry.AddVertex(p1.x, p1.y, topLevel, 0.0, 0.0, 0.0, p1.x, topLevel);
+				bIGeometry.AddVertex(p1.x, p1.y, topLevel, 0.0, 0.0, 0.0, p1.x, topLevel);
 				
 				bIGeometry.AddFace();
 				
 				Vector3 p3=this.heightPoints[(i+1)*heightPointsPerRow-1].Position;
-				n=bIGeometry.AddVertex(p3.x, p3.y, topLevel, 0.0, 0.0, 0.0, p3.x, topLevel);
+				bIGeometry.AddVertex(p3.x, p3.y, topLevel, 0.0, 0.0, 0.0, p3.x, topLevel);
 				
 				Vector3 p4=this.heightPoints[(i+2)*heightPointsPerRow-1].Position;
-				n=bIGeometry.AddVertex(p4.x, p4.y, topLevel, 0.0, 0.0, 0.0, p4.x, topLevel);
+				bIGeometry.AddVertex(p4.x, p4.y, topLevel, 0.0, 0.0, 0.0, p4.x, topLevel);
 				
-				n=bIGeometry.AddVertex(p4.x, p4.y, d2, 0.0, 0.0, 0.0, p4.x, d2);
+				bIGeometry.AddVertex(p4.x, p4.y, d2, 0.0, 0.0, 0.0, p4.x, d2);
 				
-				n=bIGeometry.AddVertex(p3.x, p3.y, d2, 0.0, 0.0, 0.0, p3.x, d2);
+				bIGeometry.AddVertex(p3.x, p3.y, d2, 0.0, 0.0, 0.0, p3.x, d2);
 
 				bIGeometry.AddFace();
 			}
@@ -336,26 +336,26 @@ namespace Brivelin.CyAEC.Elements.Terrain
 				int n;
 				Vector3 p1=this.heightPoints[i].Position;
 
-				n=bIGeometry.AddVertex(p1.x, p1.y, topLevel, 0.0, 0.0, 0.0, p1.y, topLevel);
+				bIGeometry.AddVertex(p1.x, p1.y, topLevel, 0.0, 0.0, 0.0, p1.y, topLevel);
 				
 				Vector3 p2=this.heightPoints[i+1].Position;
-				n=bIGeometry.AddVertex(p2.x, p2.y, topLevel, 0.0, 0.0, 0.0, p2.y, topLevel);
+				bIGeometry.AddVertex(p2.x, p2.y, topLevel, 0.0, 0.0, 0.0, p2.y, topLevel);
 				
-				n=bIGeometry.AddVertex(p2.x, p2.y, d2, 0.0, 0.0, 0.0, p2.y, d2);
+				bIGeometry.AddVertex(p2.x, p2.y, d2, 0.0, 0.0, 0.0, p2.y, d2);
 				
-				n=bIGeometry.AddVertex(p1.x, p1.y, d2, 0.0, 0.0, 0.0, p1.y, d2);
+				bIGeometry.AddVertex(p1.x, p1.y, d2, 0.0, 0.0, 0.0, p1.y, d2);
 				
 				bIGeometry.AddFace();
 				
 				Vector3 p3=this.heightPoints[heightPointsPerRow*(heightPointsPerRow-1)+i].Position;
-				n=bIGeometry.AddVertex(p3.x, p3.y, d2, 0.0, 0.0, 0.0, p3.y, d2);
+				bIGeometry.AddVertex(p3.x, p3.y, d2, 0.0, 0.0, 0.0, p3.y, d2);
 				
 				Vector3 p4=this.heightPoints[heightPointsPerRow*(heightPointsPerRow-1)+i+1].Position;
-				n=bIGeometry.AddVertex(p4.x, p4.y, d2, 0.0, 0.0, 0.0, p4.y, d2);
+				bIGeometry.AddVertex(p4.x, p4.y, d2, 0.0, 0.0, 0.0, p4.y, d2);
 				
-				n=bIGeometry.AddVertex(p4.x, p4.y, topLevel, 0.0, 0.0, 0.0, p4.y, topLevel);
+				bIGeometry.AddVertex(p4.x, p4.y, topLevel, 0.0, 0.0, 0.0, p4.y, topLevel);
 				
-				n=bIGeometry.AddVertex(p3.x, p3.y, topLevel, 0.0, 0.0, 0.0, p3.y, topLevel);
+				bIGeometry.AddVertex(p3.x, p3.y, topLevel, 0.0, 0.0, 0.0, p3.y, topLevel);
 
 				bIGeometry.AddFace();
 			}
