@@ -4,6 +4,7 @@ using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
+using Cursor = Brivelin.CyCore.Cursors.Cursor;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;

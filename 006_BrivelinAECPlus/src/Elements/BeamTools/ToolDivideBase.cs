@@ -4,6 +4,7 @@ using System.Windows.Forms;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
+using Cursor = Brivelin.CyCore.Cursors.Cursor;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.UndoRedo;

@@ -6,6 +6,7 @@ using System.Drawing;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Cursors;
+using Cursor = Brivelin.CyCore.Cursors.Cursor;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;

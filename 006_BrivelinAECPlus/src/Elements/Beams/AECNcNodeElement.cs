@@ -26,7 +26,6 @@ using Brivelin.AECPlus.NcStruct.Solids;
 using Brivelin.AECPlus.Elements.Common;
 using Brivelin.AECPlus.Tools;
 
-using A = Batiment.Core.Structor;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Materials;

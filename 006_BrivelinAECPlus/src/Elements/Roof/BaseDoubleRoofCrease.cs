@@ -58,7 +58,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 		/// </summary>
 		/// <param name="rayX"></param>
 		/// <param name="plate"></param>
-		internal override RayXYZArray CreateHalfRay(RayXYZArray rayX, GarmeZo.GarmeZoSurface plate)
+		internal override RayXYZArray ClippAxisList(RayXYZArray rayX, GarmeZo.GarmeZoSurface plate)
 		{
             try
             {
@@ -103,14 +103,14 @@ namespace Brivelin.AECPlus.Elements.Roof
 
         }
         
-        internal override void MakeSurface()
+        internal override void CreateOrUpdateRoofSurfaces()
 		{
 			// Makes the generated surfaces BaseRoofDoubleSurface, so GetSurfaceColl finds them.
-			MakeSurface(typeof(BaseRoofDoubleSurface));
+			CreateOrUpdateRoofSurfaces(typeof(BaseRoofDoubleSurface));
 		}
 
 
-        internal override BaseRoofSurface CreateSurface(GarmeZo.GarmeZoSurface plate)
+        internal override BaseRoofSurface CreateRoofSurface(GarmeZo.GarmeZoSurface plate)
         {
             // The double surface starts with an unknown material.
             return new BaseRoofDoubleSurface(Document, new RoofSurfaceProperties(typeof(BaseRoofDoubleSurface), (int)RoofMaterial.Unknown), plate);
@@ -126,13 +126,13 @@ namespace Brivelin.AECPlus.Elements.Roof
            return  new BeamDoubleRafter(doc, BeamProps);
         }
 
-        internal override Poly3List GetSurface3Ds()
+        internal override Poly3List GetRoofSurfaces()
         {
             // Surfaces come from the parent crease's properties, not this crease's own.
             return (Parent as BaseRoofCrease).CreaseProperties.Data.GetDoubleSurfaces();
         }
 
-        internal override BaseObjectCollList GetSurfaceColl(bool recur) { return FindChildren(typeof(BaseRoofDoubleSurface), recur); }
-        internal override BaseObjectCollList GetRafterColl(bool recur, System.Type creaseType) { return FindChildren(typeof(BeamDoubleRafter), recur, creaseType); }
+        internal override BaseObjectCollList ChildSurfaceElements(bool recur) { return FindChildren(typeof(BaseRoofDoubleSurface), recur); }
+        internal override BaseObjectCollList ChildRafterElements(bool recur, System.Type creaseType) { return FindChildren(typeof(BeamDoubleRafter), recur, creaseType); }
     }
 }

@@ -19,7 +19,6 @@ using Brivelin.CyAEC.Materials;
 using Brivelin.AECPlus.Elements.Common;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.AECPlus.BatiRoof;
-using A = Brivelin.MApp.Akim;
 namespace Brivelin.AECPlus.Elements.Roof {
 	[Serializable]
 	public class BaseRoofSurfacePlate: BaseRoofSurface, IAECTreeElement, ISerializable, ICustomTaskProvider {

@@ -1,10 +1,7 @@
 using System;
 using System.Runtime.Serialization;
 using C = Brivelin.CyCore;
-using A = Brivelin.ArxPlus;
 using NC = Brivelin.CyNcStruct;
-using G = Brivelin.CyGUI.UIConstants;
-using U = Brivelin.BatiUtils.Util;
 using M = Brivelin.CyMath;
 using Solid = Brivelin.CySolid.Solid;
 
