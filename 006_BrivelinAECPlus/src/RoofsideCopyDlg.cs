@@ -15,6 +15,7 @@ using Infragistics.Win.Misc;
 using System.Data;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.AECPlus.Elements.Roof;
+using Brivelin.AECPlus.BatiRoof;
 using Brivelin.CyNcStruct.Lib3D;
 
 

@@ -20,7 +20,6 @@ using Brivelin.AECPlus;
 using Brivelin.AECPlus.Elements.Roof;
 using Brivelin.CyAEC.Elements.Roof;
 using Infragistics.Win;
-using Infragistics.Win.UltraWinInfoList;
 using System.Collections.Generic;
 using System.Reflection.Emit;
 using System.Security.AccessControl;

@@ -10,6 +10,7 @@ using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.CyCore.UndoRedo;
 using Brivelin.CySolid;
+using Brivelin.CyNcStruct;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinEditors;
 using Brivelin.AECPlus.Elements.Common;

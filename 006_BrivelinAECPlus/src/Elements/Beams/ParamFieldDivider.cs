@@ -11,6 +11,7 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using System;
 using System.Runtime.Serialization;
+using DoubleCollection = Brivelin.CyMath.Collections.DoubleList;
 
 #region Class ParamFieldDivider
 

@@ -1122,7 +1122,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
         internal BaseNcBeamProperties GetTrimmerJointBeamProperties(Builders.RoofJointFlags flags)
         {
-            return BeamTrimmerJoint.GetBeamProperties(flags.currentBeamAssembly, flags.jointingType);
+            return BeamTrimmerJoint.GetDefaultProperties(flags.currentBeamAssembly, flags.jointingType);
         }
 
         /// <summary>

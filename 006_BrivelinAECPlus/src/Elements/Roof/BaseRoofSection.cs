@@ -15,6 +15,7 @@ using Brivelin.CyCore.Collections;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyAEC;
+using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Roof;
 using CC = Brivelin.CyCore.Collections;
 using GarmeZo;

@@ -7,7 +7,6 @@ using System.Runtime.Serialization;
 using System.Windows.Forms;
 
 using Infragistics.Win;
-using Infragistics.Win.UltraWinListView;
 using Infragistics.Win.UltraWinEditors;
 
 using Brivelin.CyAEC;

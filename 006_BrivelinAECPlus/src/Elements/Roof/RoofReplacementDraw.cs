@@ -12,11 +12,11 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.CyGUI.Drawing;
+using Brivelin.CyAEC;
 using Brivelin.CyAEC.Elements.Roof;
 
 using Brivelin.CySolid;
 
-using Infragistics.Win.UltraWinMaskedEdit;
 
 using Brivelin.AECPlus.GeoTools;
 

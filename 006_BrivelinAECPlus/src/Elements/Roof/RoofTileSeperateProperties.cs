@@ -20,6 +20,7 @@ using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyAEC.Elements.Roof;
 
 using GarmeZo;
+using DoubleCollection = Brivelin.CyMath.Collections.DoubleList;
 
 namespace Brivelin.AECPlus.Elements.Roof
 {
