@@ -1,0 +1,64 @@
+using Brivelin.CyCore.Collections;
+using Brivelin.CyMath;
+using Brivelin.CyMath.Collections;
+using Brivelin.CyNcStruct.Lib3D;
+
+using Brivelin.AECPlus.Elements.Beams;
+using Brivelin.AECPlus.Elements.Roof;
+namespace A
+{
+    /// <summary>
+    /// Two roof sections whose rafters a tie piece joins: their rafter axes and their outlines.
+    /// </summary>
+    abstract class CL
+    {
+        public BaseRoofSection gx;
+        public BaseRoofSection gy;
+
+        protected CL(BaseRoofSection section1, BaseRoofSection section2)
+        {
+            gx = section1;
+            gy = section2;
+        }
+
+        /// <summary>
+        /// Adds the axis of each rafter of the section, from its start along its length, tagged
+        /// with its placement.
+        /// </summary>
+        protected void P(BaseRoofSection section, ref RayXYZArray rays)
+        {
+            foreach (BeamRafter rafter in section.FindChildren(typeof(BeamRafter), true))
+            {
+                if (rafter.Bough == null) continue;
+                Matrix34 m = rafter.Bough.Matrix;
+                double length = rafter.Bough.GetParaDouble(SL.L(199092));
+                RafterPlacement tag = new RafterPlacement();
+                tag.Rafter = rafter;
+                tag.Node = rafter.Bough;
+                tag.Transform = m;
+                tag.Crease = rafter.FindParent(typeof(BaseRoofCrease)) as BaseRoofCrease;
+                rays.Add(new RayXYZ(true, m.Origin, m.MultPointX(length), tag));
+            }
+        }
+
+        /// <summary>The rafter groups, one a plane across both sections.</summary>
+        public abstract UL M();
+
+        /// <summary>The roof surfaces of both sections.</summary>
+        public Poly3List P()
+        {
+            Poly3List outlines = new Poly3List();
+            foreach (BaseRoofSection section in new BaseRoofSection[] { gx, gy })
+            {
+                if (section == null) continue;
+                foreach (BaseRoofCrease crease in section.FindChildren(typeof(BaseRoofCrease), false))
+                {
+                    Poly3List surfaces = crease.GetRoofSurfaces();
+                    if (surfaces == null) continue;
+                    foreach (Poly3 surface in surfaces) outlines.Add(surface);
+                }
+            }
+            return outlines;
+        }
+    }
+}
