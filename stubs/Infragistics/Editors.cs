@@ -13,13 +13,12 @@ namespace Infragistics.Win
     public enum DropDownStyle { Default, DropDown, DropDownList }
 
     /// <summary>One item of an option set or value list: a value with its display text.</summary>
-    public class ValueListItem
+    public class ValueListItem : Infragistics.Shared.SubObjectBase
     {
         public ValueListItem() { }
         public ValueListItem(object dataValue, string displayText) { DataValue = dataValue; DisplayText = displayText; }
         public object DataValue { get; set; }
         public string DisplayText { get; set; }
-        public string ForceApplyResources { get; set; }
         public object Tag { get; set; }
         /// <summary>The look of the item; its Image (an image list index or an Image) is drawn before the text.</summary>
         public Appearance Appearance { get; set; }

@@ -98,6 +98,8 @@ namespace Infragistics.Win.UltraWinTabControl
         public UltraWinTabs.TabLayoutStyle TabLayoutStyle { get; set; }
         public Appearance Appearance { get; set; } = new Appearance();
         public Appearance ClientAreaAppearance { get; set; } = new Appearance();
+        /// <summary>Kept as given; the stand-in's tabs show no close button.</summary>
+        public Appearance CloseButtonAppearance { get; set; } = new Appearance();
         public bool UseAppStyling { get; set; }
         public Margins TabPageMargins { get; } = new Margins();
         public DefaultableBoolean ShowButtonSeparators { get; set; }

@@ -14,6 +14,7 @@ namespace Infragistics.Win
     public enum ToolTipImage { Default, None, Info, Warning, Error, Custom }
     public enum HAlign { Default, Left, Center, Right }
     public enum VAlign { Default, Top, Middle, Bottom }
+    public enum Alpha { Default, UseAlphaLevel, Opaque, Transparent }
 
     /// <summary>Look of an element: colours and image. The image may be an Image, or a key/index into an image list.</summary>
     public partial class Appearance
@@ -25,6 +26,8 @@ namespace Infragistics.Win
         public string ForceApplyResources { get; set; }
         public Color BackColor { get; set; } = Color.Empty;
         public Color BackColor2 { get; set; } = Color.Empty;
+        /// <summary>Kept as given; the stand-in draws BackColor as is.</summary>
+        public Alpha BackColorAlpha { get; set; }
         public Color BackColorDisabled { get; set; } = Color.Empty;
         public Color BackColorDisabled2 { get; set; } = Color.Empty;
         public Color ForeColor { get; set; } = Color.Empty;
