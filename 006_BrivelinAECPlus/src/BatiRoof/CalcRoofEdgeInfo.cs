@@ -9,6 +9,7 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.PrilaZo;
 using GarmeZo;
+using Brivelin.CyAEC.Elements.Roof;
 
 namespace Brivelin.AECPlus.BatiRoof
 {

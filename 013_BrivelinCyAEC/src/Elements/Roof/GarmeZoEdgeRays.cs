@@ -8,7 +8,7 @@ namespace Brivelin.CyAEC.Elements.Roof
     /// The edges of roof engine surfaces as rays (from the edge point to its end, Tag: the edge),
     /// as the roof timber reads them.
     /// </summary>
-    internal static class GarmeZoEdgeRays
+    public static class GarmeZoEdgeRays
     {
         public static RayXYZArray GetEdges(this GarmeZoSurface surface, bool withHoles)
         {
