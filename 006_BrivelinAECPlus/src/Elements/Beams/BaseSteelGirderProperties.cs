@@ -15,6 +15,7 @@ namespace Brivelin.AECPlus.Elements.Beams
     using Brivelin.Preview;
     using System.Runtime.Serialization;
     using ResourceHelper = Brivelin.AECPlus.ResourceHelper;
+    using C = A;
 
     /// <summary>
     /// Property set for a steel girder: profile series, size, width and height of the section, and

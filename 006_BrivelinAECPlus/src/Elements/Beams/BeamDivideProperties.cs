@@ -7,6 +7,7 @@ namespace Brivelin.AECPlus.Elements.Beams
     using Brivelin.AECPlus.Elements.Common;
     using Brivelin.PrilaZo;
     using Brivelin.Preview;
+    using C = A;
 
     /// <summary>
     /// Property set for a divided beam: holds the field divider plus the roof section and crease
