@@ -9,6 +9,7 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
+using Geo2D = Brivelin.CyMath.Geo2D;
 using Brivelin.CyNcStruct;
 
 using Brivelin.CyAEC;
