@@ -41,7 +41,7 @@ namespace Brivelin.AECPlus.Tools
             {
                 // The third click sets the opposite corner, and returning Free ends the tool.
                 P2 = new Vector3(targetPoint);
-	            return Result.Free;
+	            return Result.GoOn;
             }        
     	
             return Result.GoOn;

@@ -74,7 +74,12 @@ namespace Brivelin.CyCore.Tools
          PermanentOptionsControl = 8,
          NoCursor = 16,
          RetainTransformationCS = 32,
-         Universal2D = 64
+         Universal2D = 64,
+         // Named by 006's beam tools (another version's flags): kept on the tool, read by none.
+         duplicate = 128,
+         flag_locked = 256,
+         pointTransfer = 512,
+         FilterActive = 1024
       }
 
       public Tool(Document doc, BFoil foil, string undoText, Cursor cursor, ExclusiveMode exclusiveMode)

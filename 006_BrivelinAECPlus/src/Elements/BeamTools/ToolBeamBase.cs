@@ -354,7 +354,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                         {
                             currentBeam = new BeamRafter(Document, beamMatrix, AxisLength, beamProps);
                             currentBeam.ConstructSolidGeometry();
-                            currentBeam.AddUndoEntry(Document.UndoMode.LocalOnly, CyCore.UndoRedo.UndoManager.UndoType.Individual);
+                            currentBeam.AddUndoEntry(Document.UndoMode.None, CyCore.UndoRedo.UndoManager.UndoType.Changed);
 
                             currentBeam.InsertTreeToDocument(TreeArgs.defaultTreeArgs, foil, true);
                         }
@@ -364,7 +364,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                             BeamRafter realBeam = rafterCrease.T(Document, beamMatrix, AxisLength, beamProps);
                             // The crease is recorded for undo before it is removed and rebuilt.
                             // The undo entry must exist before the tree changes.
-                            TreeUndoEntry locTA = new TreeUndoEntry(document, CyCore.UndoRedo.UndoManager.UndoType.Composite, undoText);
+                            TreeUndoEntry locTA = new TreeUndoEntry(document, CyCore.UndoRedo.UndoManager.UndoType.Model, undoText);
                             locTA.AddUndoElement(rafterCrease);
                             locTA.CloseEntry();
 
@@ -692,7 +692,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
             UpdateAllViews(ViewUpdateReason.WorkPlaneChange);
 
             // Cancel the current command (i.e. dialog).
-            Brivelin.CyCore.Tools.Tool currentCommand = document.ToolStack.Pop(Tool.Result.Aborted);
+            Brivelin.CyCore.Tools.Tool currentCommand = document.ToolStack.Pop(Tool.Result.Abort);
         }
 
         /// <summary>
@@ -705,7 +705,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
             if (e.KeyCode == Keys.Escape)
             {
                 // Cancel the current command (i.e. dialog).
-                return Brivelin.CyCore.Tools.Tool.Result.Cancelled;
+                return Brivelin.CyCore.Tools.Tool.Result.Abort;
             }
             // Placement keys only act once at least one point has been picked. The cursor is
             // redrawn only when a key changed a placement setting.

@@ -222,7 +222,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
         public override void Menu_ExitClick(object sender, EventArgs e)
         {
             base.Menu_ExitClick(sender, e);
-            Tool bs = this.Document.ToolStack.Pop(Tool.Result.Removed);
+            Tool bs = this.Document.ToolStack.Pop(Tool.Result.Exit);
         }
 
         public override void SetStatusbarText()

@@ -144,7 +144,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
             {
                 object o;
                 PlanePN pln = this.SnapPlanePN(out o);
-                if (pln == null) return Result.fail;
+                if (pln == null) return Result.Abort;
 
                 if (o is Line3)
                 {
@@ -177,7 +177,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                     Tool.Result res = AddSelectedPlane(this.ShiftSelectionActive, pln, l3);
                 }
             }
-            return Result.fail;
+            return Result.Abort;
         }
 
 
@@ -238,7 +238,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
             FireOnSelectedObject(this, new Brivelin.AECPlus.Tools.ToolEventSenderArgs(pln));
 
             RefreshCursor();
-            return Result.fail;
+            return Result.Abort;
         }
 
        

@@ -393,7 +393,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 
                             baseBeamarea.AddChildElement( ae, false );
                         }
-                        baseBeamarea.AddUndoEntry( Document.UndoMode.UndoForUser, UndoManager.UndoType.New );
+                        baseBeamarea.AddUndoEntry( Document.UndoMode.CreateItem, UndoManager.UndoType.Inserted );
                         baseBeamarea.InsertTreeToDocument( TreeArgs.defaultTreeArgs, foil, true );
                     }
                     // Use Enhance Carpentry Function
@@ -405,7 +405,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                         // is removed or rebuilt, so that one undo restores the previous structure.
                         // With the carpentry plugin the whole shape is captured, and without it
                         // only the crease.
-                        TreeUndoEntry treeUndoEntry = new TreeUndoEntry( document, UndoManager.UndoType.Replacement, undoText );
+                        TreeUndoEntry treeUndoEntry = new TreeUndoEntry( document, UndoManager.UndoType.Replace, undoText );
                         if ( existCarpPlugin )
                             treeUndoEntry.AddUndoElement( sShape );
                         else

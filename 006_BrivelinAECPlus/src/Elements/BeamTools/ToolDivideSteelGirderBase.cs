@@ -121,7 +121,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
           int res = steel.AddChildElement(beam, false);
         }
 
-        steel.AddUndoEntry(Document.UndoMode.undo, UndoManager.UndoType.undo);
+        steel.AddUndoEntry(Document.UndoMode.CreateItem, UndoManager.UndoType.Changed);
         steel.InsertTreeToDocument(TreeArgs.defaultTreeArgs, Foil, true);
       }
 
@@ -212,7 +212,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
       catch (Exception e)
       {
         Logging.Log(this, e.StackTrace, LoggingType.Debug);
-        return Result.cancel;
+        return Result.Abort;
       }
     }
 

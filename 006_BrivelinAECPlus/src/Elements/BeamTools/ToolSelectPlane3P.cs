@@ -98,7 +98,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 		public override void Menu_ExitClick(object sender, EventArgs e)
 		{
 			base.Menu_ExitClick(sender, e);
-			this.Document.ToolStack.Pop(Tool.Result.Removed);
+			this.Document.ToolStack.Pop(Tool.Result.Exit);
         }
 
 		private void AddGraphicsToCursor()

@@ -71,7 +71,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
         if (!mSingleSelection)
         {
           ShiftSelectionActive = true;
-          return Result.notify;
+          return Result.GoOn;
         }
       }
 
@@ -102,14 +102,14 @@ namespace Brivelin.AECPlus.Elements.BeamTools
       }
 
       // Always reports notify, whatever the base tool returned.
-      return Tool.Result.notify;
+      return Tool.Result.GoOn;
     }
 
     //
     public override void Menu_ExitClick(object sender, EventArgs e)
     {
       base.Menu_ExitClick(sender, e);
-      Tool t = Document.ToolStack.Pop(Result.cancel);
+      Tool t = Document.ToolStack.Pop(Result.Abort);
     }
 
     #endregion
@@ -176,7 +176,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
       // deselection.
       FireOnSelectedObject(this, new ToolEventSenderArgs(pln));
       SetCursorItems();
-      return Result.notify;
+      return Result.GoOn;
     }
 
     //

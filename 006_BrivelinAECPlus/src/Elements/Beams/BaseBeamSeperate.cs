@@ -159,7 +159,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                             string undoroot = ResourceHelper.GetString("BeamSeperate") + "tempremoved";
                             // Snapshots each original once, before it is changed, then takes its
                             // whole tree out of the document so it can be edited.
-                            TreeUndoEntry tuSeperatedElements = new TreeUndoEntry(d, UndoManager.UndoType.PropertyChanged, undoroot);
+                            TreeUndoEntry tuSeperatedElements = new TreeUndoEntry(d, UndoManager.UndoType.Changed, undoroot);
                             foreach (TempPlateArrangement barArrangement in listNewBarsArrangement)
                             {
                                 if (barArrangement.theBarArr.Count > 0)
@@ -181,7 +181,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                             undoroot = ResourceHelper.GetString("BeamSeperate") + "tempremovedplus";
                             // Only pieces after the first get a delete-type undo entry, and only
                             // when their original is a tree root.
-                            TreeUndoEntry tuAddedElements = new TreeUndoEntry(d, UndoManager.UndoType.Delete, undoroot);
+                            TreeUndoEntry tuAddedElements = new TreeUndoEntry(d, UndoManager.UndoType.Deleted, undoroot);
                             foreach (TempPlateArrangement plateArrangement in listNewBarsArrangement)
                             {
                                 if (plateArrangement.theBarArr.Count > 1)

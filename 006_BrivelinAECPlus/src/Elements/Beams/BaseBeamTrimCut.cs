@@ -144,7 +144,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                         // The undo entry is closed before any element is changed, so undo restores
                         // the state from before the cut.
                         TreeUndoEntry undoEntry = new TreeUndoEntry(document,
-                            UndoManager.UndoType.DeleteElement, ResourceHelper.GetString("Common_TrimCut"));
+                            UndoManager.UndoType.Deleted, ResourceHelper.GetString("Common_TrimCut"));
                         undoEntry.AddUndoElementList(trimProp.Objects);
                         undoEntry.CloseEntry();
 
@@ -202,7 +202,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                     if (trimProp.ObjectsBuffer.Count > 0)
                     {
                         TreeUndoEntry undoEntry = new TreeUndoEntry(document,
-                                UndoManager.UndoType.DeleteElement, ResourceHelper.GetString("Common_TrimCut"));
+                                UndoManager.UndoType.Deleted, ResourceHelper.GetString("Common_TrimCut"));
                         undoEntry.AddUndoElementList(trimProp.Objects);
                         undoEntry.CloseEntry();
 

@@ -701,7 +701,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 
                         if (DialogResult.OK == beam.ShowDialog(Brivelin.CyCore.Application.MDIParent))
                         {
-                            TreeUndoEntry entry = new TreeUndoEntry(doc, UndoManager.UndoType.Delete, undo);
+                            TreeUndoEntry entry = new TreeUndoEntry(doc, UndoManager.UndoType.Deleted, undo);
                             entry.AddUndoElement(root);
                             entry.CloseEntry();
                             bViewsDisabled = BatiUtils.GetDisableAllViewMans(doc);

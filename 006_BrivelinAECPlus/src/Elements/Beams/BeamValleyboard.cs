@@ -705,7 +705,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                             baseShape = (baseRootCrease.FindParent(typeof(BaseRoofShape)) as BaseRoofShape);
                             // The undo entry records the whole shape before any change, so undo
                             // brings back the shape as it was without the beam.
-                            TreeUndoEntry tue = new TreeUndoEntry(doc, UndoManager.UndoType.eUndoReplace, undoText);
+                            TreeUndoEntry tue = new TreeUndoEntry(doc, UndoManager.UndoType.Replace, undoText);
                             tue.AddUndoElement(baseShape);
                             tue.CloseEntry();
 

@@ -141,7 +141,7 @@ namespace Brivelin.AECPlus.Elements.Panels
                             obj1.DetachReferenceTo(this);
 
                             if (this.Foil != null)
-                                this.Document.Remove(this, Document.UndoMode.Enabled);
+                                this.Document.Remove(this, Document.UndoMode.CreateItem);
                         }
 
                         // Stops here so the detached panel does no further notification work.

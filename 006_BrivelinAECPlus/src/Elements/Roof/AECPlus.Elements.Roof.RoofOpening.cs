@@ -269,7 +269,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 crease.InitDelegates(TreeMutationReason.Creation);
 
                 // The insertion is recorded with undo, so one undo step removes the opening.
-                crease.InsertBough(newPart, Document.UndoMode.WithUndo);
+                crease.InsertBough(newPart, Document.UndoMode.CreateItem);
                 return true;
             }
             catch (Exception e)

@@ -80,7 +80,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 if (this.objectDocument != null && this.objectDocument.DocUndoManager != null)
                 {
                     string typeName = this.GetTypeName(TypeNameCase.NameFirstCapital);
-                    this.objectDocument.DocUndoManager.OpenEntry(UndoManager.UndoType.MultipleSelectionUndo, typeName);
+                    this.objectDocument.DocUndoManager.OpenEntry(UndoManager.UndoType.UndoGroup, typeName);
                     bool rcode = this.objectDocument.DocUndoManager.AddElement(this.tempClondedRoof);
                 }
             }
@@ -816,7 +816,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                     else
                     {
                         // The roof is recorded for undo before any change is made to it.
-                        TreeUndoEntry treeUndoEntry = new TreeUndoEntry(this.Document, UndoManager.UndoType.MultipleSelectionUndo, ResourceHelper.GetString(A.SL.L(194338)));
+                        TreeUndoEntry treeUndoEntry = new TreeUndoEntry(this.Document, UndoManager.UndoType.UndoGroup, ResourceHelper.GetString(A.SL.L(194338)));
                         treeUndoEntry.AddUndoElement(baseRoofShape);
                         treeUndoEntry.CloseEntry();
                         RoofStyleBaseProperties roofProps = baseRoofShape.RoofProps;

@@ -124,7 +124,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
       if (roofShape != null) {
         if (objectDocument != null && objectDocument.DocUndoManager != null) {
           string kind = ResourceHelper.GetString("EditPartialElement");
-          bool openEntry = objectDocument.DocUndoManager.OpenEntry(UndoManager.UndoType.ReplaceRoof, kind);
+          bool openEntry = objectDocument.DocUndoManager.OpenEntry(UndoManager.UndoType.Replace, kind);
           bool addedElement = objectDocument.DocUndoManager.AddElement(roofShape);
         }
       }

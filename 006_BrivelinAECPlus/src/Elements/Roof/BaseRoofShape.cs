@@ -1854,7 +1854,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             this.ConstructSolidGeometryEx( true, false);
 
             object updateData               = this.GetUpdateData( TreeMutationReason.Transformation);
-            this.UpdateTree( Document.UndoMode.UndoExecute, updateData, false, true, false);
+            this.UpdateTree( Document.UndoMode.CreateItem, updateData, false, true, false);
             
         }
 
@@ -1960,7 +1960,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
             object updateData               = this.GetUpdateData( TreeMutationReason.Transformation);
 
-            this.UpdateTree( Document.UndoMode.UndoExecute, updateData, false, true, false);            
+            this.UpdateTree( Document.UndoMode.CreateItem, updateData, false, true, false);            
     
         }
     
@@ -1994,7 +1994,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             bool wasCooling         = BatiUtils.GetDisableAllViewMans( doc);
             try
             {
-                            bool undoBool                = base.Document.DocUndoManager.AddOneEntry( UndoManager.UndoType.RemoveInsertTree, this, undoText);
+                            bool undoBool                = base.Document.DocUndoManager.AddOneEntry( UndoManager.UndoType.Replace, this, undoText);
 
                 this.RemoveTreeFromDocument( TreeArgs.defaultTreeArgs);
                 int windowIndex                 = this.AddChildElement( window as IAECElement, false);

@@ -212,7 +212,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                     {
                         //Register parent roof for undo/redo
                         string undoText = ResourceHelper.GetString(Language.StaticLiterals.docMngrForm_tree_modifyModelElement);
-                        this.objectDocument.DocUndoManager.OpenEntry(UndoManager.UndoType.ModifyElement, undoText);
+                        this.objectDocument.DocUndoManager.OpenEntry(UndoManager.UndoType.Changed, undoText);
                         bool L_bOK = this.objectDocument.DocUndoManager.AddElement(aRoof);
                         return;
                     }
@@ -676,7 +676,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                         }
 
                         //Register parent roof for undo/redo
-                        bool beginEntry = aDoc.DocUndoManager.OpenEntry(UndoManager.UndoType.ModifyElement, undoText);
+                        bool beginEntry = aDoc.DocUndoManager.OpenEntry(UndoManager.UndoType.Changed, undoText);
 
                         bool op1 = aDoc.DocUndoManager.AddElement(aRoof);
                         aDoc.DocUndoManager.CloseEntry();
