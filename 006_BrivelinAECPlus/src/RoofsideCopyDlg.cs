@@ -433,11 +433,11 @@ namespace Brivelin.AECPlus
 			UpdateDialogDataResult updateResult;
 			if (updateDialogData)
 			{
-				updateResult = UpdateDialogDataResult.DataValid;
+				updateResult = UpdateDialogDataResult.DataValidated;
 			}
 			else
 			{
-				updateResult = UpdateDialogDataResult.ErrorInDialogData;
+				updateResult = UpdateDialogDataResult.DataInvalid;
 			}
 			updatingDialogData = false;
 			return updateResult;

@@ -488,9 +488,9 @@ namespace Brivelin.AECPlus.BatiRoof
 			if (updateDialogData == false)
 			{
 				updatingDialogData = true;
-				result = UpdateDialogDataResult.Updated;
+				result = UpdateDialogDataResult.DialogUpdated;
 			}
-			else result = UpdateDialogDataResult.DataAndDialogUpdated;
+			else result = UpdateDialogDataResult.DialogUpdated;
 			updatingDialogData = false;
 			return result;
 		}

@@ -83,28 +83,28 @@ namespace Brivelin.AECPlus.BatiRoof
 			// does not update itself again and again.
 			if (this.updatingDialogData)
 			{
-				return UpdateDialogDataResult.Canceled;
+				return UpdateDialogDataResult.UpdateCanceled;
 			}
 
             // Only WoodenPartListData is handled here; a RoofEdgeListData page returns
             // NothingToDo.
             if (!(  this.Data is WoodenPartListData))
             {
-                return UpdateDialogDataResult.NothingToDo;
+                return UpdateDialogDataResult.NoOperation;
             }
 
-            UpdateDialogDataResult result = UpdateDialogDataResult.Canceled;
+            UpdateDialogDataResult result = UpdateDialogDataResult.UpdateCanceled;
             // No values are exchanged either way; the method only reports Modified when reading
             // from the data and Updated when writing to it.
             if (!updateDialogData)
             {
                 // stop infinite loop
                 this.updatingDialogData = true;
-                result = UpdateDialogDataResult.Modified;
+                result = UpdateDialogDataResult.DataChanged;
             }
             else
             {
-                result = UpdateDialogDataResult.Updated;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
 
             // The flag is always cleared before returning, so the guard holds only within a single

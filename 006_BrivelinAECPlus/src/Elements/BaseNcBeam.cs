@@ -265,7 +265,7 @@ namespace Brivelin.AECPlus.Elements
       {
         case TypeNameCase.Long:
           return ResourceHelper.GetString("strBaseNcBeam");
-        case TypeNameCase.Default:
+        case TypeNameCase.Standard:
         case TypeNameCase.Short:
         default:
           return ResourceHelper.GetString("strBeam");

@@ -31,13 +31,13 @@ namespace Brivelin.AECPlus.Tools
         switch(base.ValueType)
         {
           case Brivelin.CyGUI.Controls.NumericValueType.Common:
-            return eBatiNumericValueType.Common;
+            return eBatiNumericValueType.Nothing;
           case Brivelin.CyGUI.Controls.NumericValueType.Angle:
             return eBatiNumericValueType.Angle;
-          case Brivelin.CyGUI.Controls.NumericValueType.Common:
+          case Brivelin.CyGUI.Controls.NumericValueType.Length:
             return eBatiNumericValueType.Length;
           default:
-            return eBatiNumericValueType.Common;
+            return eBatiNumericValueType.Nothing;
         }
       }
       set
@@ -46,14 +46,14 @@ namespace Brivelin.AECPlus.Tools
         // the base ValueType unchanged.
         switch(value)
         {
-          case eBatiNumericValueType.Common:
+          case eBatiNumericValueType.Nothing:
             base.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
             break;
           case eBatiNumericValueType.Angle:
             base.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Angle;
             break;
           case eBatiNumericValueType.Length:
-            base.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
+            base.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Length;
             break;
           default:
             break;

@@ -134,7 +134,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 
 		public override Object GetUpdateData(TreeMutationReason reason)
 		{
-			if (reason == TreeMutationReason.ReplaceElement)
+			if (reason == TreeMutationReason.ExChanged)
 				return null;
 			return this;
 		}
@@ -209,10 +209,10 @@ namespace Brivelin.AECPlus.Elements.Beams
 			}
 			switch (eventArgs.EventArgs.Reason)
 			{
-				case DialogChangeReason.MaterialChange:
+				case DialogChangeReason.MaterialChanged:
 					UpdateMaterials();
 					break;
-				case DialogChangeReason.DefaultConstruction:
+				case DialogChangeReason.DefaultsLoading:
 					ConstructSolidGeometry();
 					visualizationObject = CreateVisualizationObject();
 					break;
@@ -602,7 +602,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 
 		public override object GetRebuildElement(object sender, TreeMutationReason reason)
 		{
-			if (reason == TreeMutationReason.ReplaceElement)
+			if (reason == TreeMutationReason.ExChanged)
 			{
 				BaseBeamArea bea = Parent as BaseBeamArea;
 				if (bea != null)

@@ -84,13 +84,13 @@ namespace Brivelin.AECPlus.Elements.Beams
         {
             switch (nameCase)
             {
-                case TypeNameCase.lower:
+                case TypeNameCase.LowerCase:
                     goto default;
 
-                case TypeNameCase.upper:
+                case TypeNameCase.UpperCase:
                     goto default;
 
-                case TypeNameCase.capital:
+                case TypeNameCase.Capital:
                     goto default;
 
                 default:

@@ -142,7 +142,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                             RefreshVisualizationMaterials();
                             return;
                         }
-                    case DialogChangeReason.OK:
+                    case DialogChangeReason.Ok:
                         {
                             break;
                         }

@@ -350,8 +350,8 @@ namespace Brivelin.AECPlus.Elements.Beams
     {
       switch (nameCase)
       {
-        case TypeNameCase.eLowerCase: return ResourceHelper.GetString("stahltrŠger");
-        case TypeNameCase.eUpperCase: return ResourceHelper.GetString("STAHLTRöGER");
+        case TypeNameCase.LowerCase: return ResourceHelper.GetString("stahltrŠger");
+        case TypeNameCase.UpperCase: return ResourceHelper.GetString("STAHLTRöGER");
       }
       return ResourceHelper.GetString("stahltrŠger");
     }

@@ -151,7 +151,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                     return s;
                 case TypeNameCase.Title:
                     return p;
-                case TypeNameCase.PropertyGrid:
+                case TypeNameCase.Standard:
                     return v;
             }
 
@@ -171,7 +171,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             BaseRoofShape roof = FindParent(typeof(BaseRoofShape)) as BaseRoofShape;
             if (roof != null)
             {
-                if (reason == TreeMutationReason.Construction)
+                if (reason == TreeMutationReason.Inserted)
                 {
                     base.InitDelegates(reason);
                     return;

@@ -81,8 +81,8 @@ namespace Brivelin.AECPlus.Elements.Beams
     {
       switch (nameCase)
       {
-        case TypeNameCase.eLowerCase: return ResourceHelper.GetString("unterkonstruktion");
-        case TypeNameCase.eUpperCase: return ResourceHelper.GetString("UNTERKONSTRUKTION");
+        case TypeNameCase.LowerCase: return ResourceHelper.GetString("unterkonstruktion");
+        case TypeNameCase.UpperCase: return ResourceHelper.GetString("UNTERKONSTRUKTION");
       }
       return ResourceHelper.GetString("unterkonstruktion");
     }

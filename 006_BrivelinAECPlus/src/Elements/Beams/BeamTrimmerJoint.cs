@@ -93,15 +93,15 @@ namespace Brivelin.AECPlus.Elements.Beams
 			switch (nameCase)
 			{
 				case TypeNameCase.FirstCharCapital:
-				case TypeNameCase.NameCaseUndefined:
+				case TypeNameCase.Undefined:
 					return ResourceHelper.GetString("EAEC.BillOfMaterialName.Trimmer");
 
 				// Same resource text as the other cases, but fully lower case, for use in the
 				// middle of a sentence.
-				case TypeNameCase.FirstCharNormalNext:
+				case TypeNameCase.Standard:
 					return ResourceHelper.GetString("EAEC.BillOfMaterialName.Trimmer").ToLower();
 
-				case TypeNameCase.AllCharCapital:
+				case TypeNameCase.UpperCase:
 					return ResourceHelper.GetString("EAEC.BillOfMaterialName.Trimmer");
 
 				default:
@@ -119,7 +119,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 		{
 			// Applying changes to this element marks its geometry as manual on the owning window
 			// or chimney, so its timber replacement keeps the edit.
-			if (reason == TreeMutationReason.Applied)
+			if (reason == TreeMutationReason.Changed)
 			{
 				SetGeometricMutatedFlag( true );
 			}

@@ -81,8 +81,8 @@ namespace Brivelin.AECPlus.Elements.Beams
         {
             switch (nameCase)
             {
-                case TypeNameCase.eTypeNamePlural: return ResourceHelper.GetString("CommonStructure.陆载Beam");
-                case TypeNameCase.eTypeNameSingular: return ResourceHelper.GetString("CommonStructure.单载beam");
+                case TypeNameCase.Plural: return ResourceHelper.GetString("CommonStructure.陆载Beam");
+                case TypeNameCase.Singular: return ResourceHelper.GetString("CommonStructure.单载beam");
                 default: return ResourceHelper.GetString("CommonStructure.陆载Beam");
             }
         }
@@ -92,7 +92,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             BaseRoofShape roofShape = FindParent(typeof(BaseRoofShape)) as BaseRoofShape;
             if(roofShape !=null)
             {
-                if (reason == TreeMutationReason.eTreeMutationNormal)
+                if (reason == TreeMutationReason.Changed)
                 {
                     base.InitDelegates(reason);
                 }

@@ -209,7 +209,7 @@ namespace Brivelin.AECPlus.Elements.Common
 		{
 			// This is a re-entrancy guard. Setting editor values raises change events that can
 			// call back into this method while the controls are being filled.
-			if (this.updatingDialogData) return UpdateDialogDataResult.Cancel;
+			if (this.updatingDialogData) return UpdateDialogDataResult.UpdateCanceled;
 
 			AECNcNodeElementProperties properties = this.Data as AECNcNodeElementProperties;
 			if (properties == null) return UpdateDialogDataResult.Error;
@@ -312,7 +312,7 @@ namespace Brivelin.AECPlus.Elements.Common
 				{
 					this.panelGeometricalData.Enabled = false;
 				}
-				result = UpdateDialogDataResult.NoUpdateNeeded;
+				result = UpdateDialogDataResult.NoOperation;
 			}
 			else
 			{

@@ -123,10 +123,10 @@ namespace Brivelin.AECPlus.Elements.Common
         {
             // Guards against re-entry while setting controls, since control changes can trigger
             // another update.
-            if (this.updatingDialogData) return UpdateDialogDataResult.inProgress;
+            if (this.updatingDialogData) return UpdateDialogDataResult.NoOperation;
 
             ComponentBaseProperties prop = this.Data as ComponentBaseProperties;
-            if (prop == null) return UpdateDialogDataResult.failed;
+            if (prop == null) return UpdateDialogDataResult.Failed;
 
             // False means data to controls; true means controls to data.
             if (!updateDialogData)
@@ -139,7 +139,7 @@ namespace Brivelin.AECPlus.Elements.Common
 
                 this.updatingDialogData = false;
 
-                return UpdateDialogDataResult.dataInitialized;
+                return UpdateDialogDataResult.DataInitialized;
             }
             else
             {
@@ -161,7 +161,7 @@ namespace Brivelin.AECPlus.Elements.Common
                 this.updatingDialogData = false;
             }
 
-            return UpdateDialogDataResult.modified | UpdateDialogDataResult.uiChanged;
+            return UpdateDialogDataResult.DataChanged | UpdateDialogDataResult.DialogChanged;
         }
 
         ///<summary>

@@ -163,11 +163,11 @@ namespace Brivelin.AECPlus.Elements.Common
         protected override UpdateDialogDataResult UpdateDialogData(bool updateDialogData)
         {
             if (updatingDialogData)
-                return UpdateDialogDataResult.NoAction;
+                return UpdateDialogDataResult.NoOperation;
 
             // are we handling the right data?
             if (!(this.Data is AECNcNodeElementProperties))
-                return UpdateDialogDataResult.CannotHandleData;
+                return UpdateDialogDataResult.DataTypeInvalid;
 
             if (!updateDialogData)
             {
@@ -225,7 +225,7 @@ namespace Brivelin.AECPlus.Elements.Common
                     this.numericEditorOffsetHorizontalDistance.Value = distance;
                 }
                 this.updatingDialogData = false;
-                return UpdateDialogDataResult.UpdatedControls;
+                return UpdateDialogDataResult.DialogUpdated;
             }
             else
             {
@@ -255,7 +255,7 @@ namespace Brivelin.AECPlus.Elements.Common
                 // Clears the flag on this branch too, so a flag left set earlier cannot block
                 // later updates.
                 this.updatingDialogData = false;
-                return UpdateDialogDataResult.Updated;
+                return UpdateDialogDataResult.DialogUpdated;
             }
         }
         #endregion 

@@ -123,8 +123,8 @@ namespace Brivelin.AECPlus.Elements.Drilling
         {
             switch (nameCase)
             {
-                case TypeNameCase.Default:
-                case TypeNameCase.CaseDependent:
+                case TypeNameCase.Standard:
+                case TypeNameCase.Undefined:
                     {
                         return ResourceHelper.GetString("DRILLING_NAME");
                     }

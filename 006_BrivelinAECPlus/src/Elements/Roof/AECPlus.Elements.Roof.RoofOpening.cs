@@ -265,8 +265,8 @@ namespace Brivelin.AECPlus.Elements.Roof
                 // looks up the roof starting from this element.
                 newPart.Parent = crease;
 
-                newPart.InitDelegates(TreeMutationReason.Creation);
-                crease.InitDelegates(TreeMutationReason.Creation);
+                newPart.InitDelegates(TreeMutationReason.Inserted);
+                crease.InitDelegates(TreeMutationReason.Inserted);
 
                 // The insertion is recorded with undo, so one undo step removes the opening.
                 crease.InsertBough(newPart, Document.UndoMode.CreateItem);

@@ -91,7 +91,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                     return ResourceHelper.GetString(59495);    //roof section text
                 case TypeNameCase.Lower:
                     return ResourceHelper.GetString(58383);    //roof section text
-                case TypeNameCase.Small:
+                case TypeNameCase.Short:
                     return ResourceHelper.GetString(57169);    //roof section text
             }
         }

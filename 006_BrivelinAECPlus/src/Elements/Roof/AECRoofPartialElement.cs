@@ -95,14 +95,14 @@ namespace Brivelin.AECPlus.Elements.Roof
 						UpdateVisuObject();
 						break;
 
-					case Brivelin.CyGUI.Base.DialogChangeReason.OK:
+					case Brivelin.CyGUI.Base.DialogChangeReason.Ok:
 					{
 						ConstructSolidGeometry();
 						visualizationObject = CreateVisualizationObject();
 					}
 						break;
 
-					case Brivelin.CyGUI.Base.DialogChangeReason.Defaults:
+					case Brivelin.CyGUI.Base.DialogChangeReason.DefaultsLoading:
 						break;
 				}
 			}

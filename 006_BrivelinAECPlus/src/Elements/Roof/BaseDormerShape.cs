@@ -79,7 +79,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             {
                 if (this.objectDocument != null && this.objectDocument.DocUndoManager != null)
                 {
-                    string typeName = this.GetTypeName(TypeNameCase.NameFirstCapital);
+                    string typeName = this.GetTypeName(TypeNameCase.UpperFirstCase);
                     this.objectDocument.DocUndoManager.OpenEntry(UndoManager.UndoType.UndoGroup, typeName);
                     bool rcode = this.objectDocument.DocUndoManager.AddElement(this.tempClondedRoof);
                 }
@@ -370,7 +370,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 {
                     case TreeMutationReason.None:
                         break;
-                    case TreeMutationReason.InitChild:
+                    case TreeMutationReason.Inserted:
                         this.SetSectionCoordinates(base.FindParent(typeof(BaseRoofSection)) as BaseRoofSection);
                         base.Tree.SetGetUpdateDataDelegate = this;
                         base.Tree.SetUpdateDelegates = this;

@@ -372,7 +372,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
 
           if (roofDragg.ShowDialog(Application.MDIParent as System.Windows.Forms.IWin32Window) == PageDialogResult.OK)
           {
-            roofCrease.InitDelegates(TreeMutationReason.ToolModified);
+            roofCrease.InitDelegates(TreeMutationReason.Changed);
             roofCrease.InsertBough(roofDragg);
 
             return true;

@@ -219,7 +219,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 {
                     // Plain calculation updates are not routed through the roof. Returning false
                     // lets the caller fall back to the base delegates.
-                    if ( reason == TreeMutationReason.UpdateCalculation)
+                    if ( reason == TreeMutationReason.Changed)
                         return false;
 
                     theElement.Tree.SetUndoEntryDelegate            = theElement;
@@ -232,7 +232,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 }
             }
 
-            if ( reason == TreeMutationReason.UpdateCalculation)
+            if ( reason == TreeMutationReason.Changed)
                 return false;
 
             theElement.Tree.SetUndoEntryDelegate            = theElement;
@@ -386,7 +386,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         {
             base.TransformedTree();
 
-            AECElement theSendingElement        = Tree.GetRebuildElement( TreeMutationReason.TreeTransformed) as AECElement;
+            AECElement theSendingElement        = Tree.GetRebuildElement( TreeMutationReason.Transformed) as AECElement;
             if ( theSendingElement       != null)
             {
                 theSendingElement               = this.FindParent( theSendingElement) as AECElement;
@@ -1849,11 +1849,11 @@ namespace Brivelin.AECPlus.Elements.Roof
             if ( !sucess)
                 return;
                 
-            this.InitDelegates( TreeMutationReason.Transformation);
+            this.InitDelegates( TreeMutationReason.Transformed);
             bool overallBool                = this.RebuildSurfaces( true);
             this.ConstructSolidGeometryEx( true, false);
 
-            object updateData               = this.GetUpdateData( TreeMutationReason.Transformation);
+            object updateData               = this.GetUpdateData( TreeMutationReason.Transformed);
             this.UpdateTree( Document.UndoMode.CreateItem, updateData, false, true, false);
             
         }
@@ -1954,11 +1954,11 @@ namespace Brivelin.AECPlus.Elements.Roof
 
 
             
-            this.InitDelegates( TreeMutationReason.Transformation);
+            this.InitDelegates( TreeMutationReason.Transformed);
             bool overallBool                = this.RebuildSurfaces( true);
             this.ConstructSolidGeometryEx( true, false);
 
-            object updateData               = this.GetUpdateData( TreeMutationReason.Transformation);
+            object updateData               = this.GetUpdateData( TreeMutationReason.Transformed);
 
             this.UpdateTree( Document.UndoMode.CreateItem, updateData, false, true, false);            
     

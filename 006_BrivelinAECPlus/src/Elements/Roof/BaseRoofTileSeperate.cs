@@ -96,11 +96,11 @@ namespace Brivelin.AECPlus.Elements.Roof
             IList L_list = this.AddDialogPages(args);
 
             // Prepare the standard set of page dialog extensions.
-            args.PageDialog.DataEventHandling = PageEventHandlingType.NoHandling;
+            args.PageDialog.DataEventHandling = PageEventHandlingType.None;
             // All three handlers are off, so the dialog does not apply data, defaults or previews
             // to this element on its own.
-            args.PageDialog.DefaultsEventHandling = PageEventHandlingType.NoHandling;
-            args.PageDialog.PreviewEventHandling = PageEventHandlingType.NoHandling;
+            args.PageDialog.DefaultsEventHandling = PageEventHandlingType.None;
+            args.PageDialog.PreviewEventHandling = PageEventHandlingType.None;
 
             return L_list;
 
