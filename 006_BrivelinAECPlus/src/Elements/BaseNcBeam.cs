@@ -280,17 +280,17 @@ namespace Brivelin.AECPlus.Elements
     /// <returns></returns>
     public override bool IsMutableBy(Modifications modification)
     {
-      if (modification.AnyFlagsSet(Modifications.NameProperty))
+      if (modification.AnyFlagsSet(Modifications.PropertyAltering))
       {
         return true;
       }
 
-      if (modification.AnyFlagsSet(Modifications.Moving | Modifications.Rotating | Modifications.Scaling))
+      if (modification.AnyFlagsSet(Modifications.Moving | Modifications.Rotating | Modifications.Scale))
       {
         return true;
       }
 
-      if (modification.AnyFlagsSet(Modifications.EditDialog))
+      if (modification.AnyFlagsSet(Modifications.PropertyAltering))
       {
         return true;
       }

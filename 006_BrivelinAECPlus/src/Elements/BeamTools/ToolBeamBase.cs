@@ -297,7 +297,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
             {
                 // View updates are paused during the replace. The finally block turns them back on
                 // only if this call paused them.
-                hasViewmans = Document.DisableAllViewMans(ViewManEnableToggleFlags.SetInvalid);
+                hasViewmans = Document.DisableAllViewMans(ViewManEnableToggleFlags.None);
                 
                 Vector3 p1 = P1;
                 Vector3 p2 = P2;

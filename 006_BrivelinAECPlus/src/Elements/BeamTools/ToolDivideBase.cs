@@ -297,7 +297,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
             bool viewman = false;
             try
             {
-                viewman = Document.DisableAllViewMans( ViewManEnableToggleFlags.modified );
+                viewman = Document.DisableAllViewMans( ViewManEnableToggleFlags.None );
 
                 // Same composition order as GetBeamMatrix: first the local edge frame, then the
                 // reference plane.

@@ -308,10 +308,10 @@ namespace Brivelin.AECPlus.Elements.Beams
 			if (FlagSet.AnyFlagsSet(modification, Modifications.Rotate))
 				return true;
 			if (FlagSet.AnyFlagsSet(modification,
-				Modifications.Divide | Modifications.Outline | Modifications.UniformOutset | Modifications.VariableOutset))
+				Modifications.Split | Modifications.ObjectAltering | Modifications.UniformOutset | Modifications.VariableOutset))
 				return true;
 			if (FlagSet.AnyFlagsSet(modification,
-				Modifications.StretchX | Modifications.StretchY))
+				Modifications.ResizeX | Modifications.ResizeY))
 				return true;
 			return false;
 		}

@@ -118,7 +118,7 @@ namespace Brivelin.AECPlus.Elements.Beams
         public static void CutObjects(Tool theTool, BeamSeperateProperties properties)
         {
             Document d = theTool.Document;
-            bool viewManEnabled = d.DisableAllViewMans(ViewManEnableToggleFlags.UpdateView);
+            bool viewManEnabled = d.DisableAllViewMans(ViewManEnableToggleFlags.None);
             try
             {
                 BaseBeamSeperate objeven = new BaseBeamSeperate(d, properties);

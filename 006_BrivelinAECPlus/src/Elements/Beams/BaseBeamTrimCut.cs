@@ -128,7 +128,7 @@ namespace Brivelin.AECPlus.Elements.Beams
         public static void CutObjects(Tool theTool, BeamTrimCutProperties properties)
         {
             bool viewUpdateState = theTool.Document.DisableAllViewMans(
-                        ViewManEnableToggleFlags.SuppressTriggerUpdate);
+                        ViewManEnableToggleFlags.None);
             try
             {
                 Document document = theTool.Document;

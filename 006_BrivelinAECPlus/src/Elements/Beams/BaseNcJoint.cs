@@ -208,7 +208,7 @@ namespace Brivelin.AECPlus.Elements.Beams
         public override bool IsMutableBy(Modifications modification)
         {
             // Only modify operations are accepted; all other modifications are refused.
-            if (FlagSet.AnyFlagsSet(modification, Modifications.Modify) == true)
+            if (FlagSet.AnyFlagsSet(modification, Modifications.ObjectAltering) == true)
             {
                 return true;
             }

@@ -123,7 +123,7 @@ namespace Brivelin.AECPlus.Elements.Beams
     /// </summary>
     public override bool IsMutableBy(Modifications modification)
     {
-      if (FlagSet.AnyFlagsSet(modification, Modifications.eCenterLine))
+      if (FlagSet.AnyFlagsSet(modification, Modifications.ObjectAltering))
       {
         return true;
       }
@@ -131,11 +131,11 @@ namespace Brivelin.AECPlus.Elements.Beams
       {
         return true;
       }
-      if (FlagSet.AnyFlagsSet(modification, (Modifications.eMaterial | Modifications.eGeometryUpdate | Modifications.eTransformation)))
+      if (FlagSet.AnyFlagsSet(modification, (Modifications.AssignProperties | Modifications.ObjectAltering | Modifications.Transform)))
       {
         return true;
       }
-      if (FlagSet.AnyFlagsSet(modification, (Modifications.eAECProperties)))
+      if (FlagSet.AnyFlagsSet(modification, (Modifications.PropertyAltering)))
       {
         return true;
       }
@@ -173,7 +173,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             case BaseObjectEventDescription.eMutate:
               // 2D view managers stay off during the reinsertion and are turned back on in finally
               // only if this call turned them off; any exception is swallowed.
-              vmdeactivate = Document.DisableAllViewMans(ViewManEnableToggleFlags.e2D);
+              vmdeactivate = Document.DisableAllViewMans(ViewManEnableToggleFlags.None);
               foreach (AECElement elem in jnt.GetJointedElements())
               {
                 if (jnt.OnClipElement(elem))

@@ -274,7 +274,7 @@ namespace Brivelin.AECPlus.Elements.Beams
         /// <returns></returns>
         public override bool IsMutableBy(Modifications modification)
         {
-            if (FlagSet.AnyFlagsSet(modification, Modifications.Movement))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.Move))
             {
                 return true;
             }
@@ -283,11 +283,11 @@ namespace Brivelin.AECPlus.Elements.Beams
                 return true;
             }
             // Unlike a rafter, a purlin also accepts copy and delete.
-            if (FlagSet.AnyFlagsSet(modification, Modifications.Rotation | Modifications.Copy | Modifications.Delete))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.Rotate | Modifications.Copy | Modifications.Delete))
             {
                 return true;
             }
-            if (FlagSet.AnyFlagsSet(modification, Modifications.Stretching | Modifications.Rotation | Modifications.Screwing))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.Stretch | Modifications.Rotate | Modifications.Screwing))
             {
                 return true;
             }

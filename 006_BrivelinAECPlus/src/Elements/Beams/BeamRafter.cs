@@ -343,11 +343,11 @@ namespace Brivelin.AECPlus.Elements.Beams
         {
             // A rafter accepts stretching, rotation, screwing, movement and entry; copy and delete
             // are not accepted here.
-            if (FlagSet.AnyFlagsSet(modification, Modifications.Stretching | Modifications.Rotation | Modifications.Screwing))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.Stretch | Modifications.Rotate | Modifications.Screwing))
             {
                 return true;
             }
-            if (FlagSet.AnyFlagsSet(modification, Modifications.Movement))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.Move))
             {
                 return true;
             }

@@ -150,7 +150,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 		{
 			// Only geometry modifications are accepted, so roof shape changes reach this beam; all
 			// other modifications are refused.
-			if( FlagSet.AnyFlagsSet( modification, Modifications.Geometry ) )
+			if( FlagSet.AnyFlagsSet( modification, Modifications.ObjectAltering ) )
 				return true;
 			return false;
 

@@ -129,7 +129,7 @@ namespace Brivelin.AECPlus.Elements.Common
         /// <returns></returns>
         public static bool GetDisableAllViewMans(CyCore.Document doc)
         {// call for Document CyDocument
-            return doc.DisableAllViewMans(CyCore.ViewManEnableToggleFlags.ExceptLayout);
+            return doc.DisableAllViewMans(CyCore.ViewManEnableToggleFlags.None);
         }
 
         /// <summary>

@@ -222,7 +222,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         {
             // Only edits to input vertex positions are accepted; every other modification is
             // refused.
-            if (FlagSet.AnyFlagsSet(modification, Modifications.InputVertexPositions))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.ObjectAltering))
             {
                 return true;
             }

@@ -229,7 +229,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         public override bool IsMutableBy(Modifications modification)
         {
             bool result;
-            if (FlagSet.AnyFlagsSet(modification, Modifications.MOVED))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.Move))
             {
                 result = true;
             }
@@ -800,7 +800,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             {
                 // View managers stay disabled during insertion. They are re-enabled in finally
                 // only if this call was the one that disabled them.
-                enableAllViewMans = this.Document.DisableAllViewMans(ViewManEnableToggleFlags.DisableAECKeyHandling);
+                enableAllViewMans = this.Document.DisableAllViewMans(ViewManEnableToggleFlags.None);
                 Section section = parentSection as Section;
                 if (section == null)
                 {

@@ -669,7 +669,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
     /// </summary>
     public override bool IsMutableBy(Modifications modification)
     {
-      if (FlagSet.AnyFlagsSet((object)modification, (object)Modifications.ModifyObject))
+      if (FlagSet.AnyFlagsSet((object)modification, (object)Modifications.ObjectAltering))
         return true;
       return false;
     }

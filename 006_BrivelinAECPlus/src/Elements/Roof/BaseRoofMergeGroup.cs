@@ -338,7 +338,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 				// Clipping and the 2D views are switched off for the whole rebuild and switched
 				// back on in finally, but only when this call was the one that switched them off.
 				enableClipping = AECManager.DisableClipping();
-				disableViewMan = this.Document.DisableAllViewMans(ViewManEnableToggleFlags.All2D);
+				disableViewMan = this.Document.DisableAllViewMans(ViewManEnableToggleFlags.None);
 
 				BaseBeamArea beamA = data as BaseBeamArea;
 				if (null != beamA)

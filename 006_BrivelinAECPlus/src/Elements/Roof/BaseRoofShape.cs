@@ -1726,13 +1726,13 @@ namespace Brivelin.AECPlus.Elements.Roof
 		public override bool IsMutableBy( Modifications modification)
 		{
 			if ( FlagSet.AnyFlagsSet(  modification,
-									    Modifications.Rotation
+									    Modifications.Rotate
 									  )
 			   )
 				return true;
 			if ( FlagSet.AnyFlagsSet(  modification,
-									    Modifications.MirrorX
-									  | Modifications.MirrorY
+									    Modifications.MirrowX
+									  | Modifications.MirrowY
 									)
 			   )
 				return true;
@@ -2092,7 +2092,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                         {
                             // Views and clipping are turned off around the replace. Clipping is
                             // switched back on before ChangeElement runs.
-                            bool disableBool            = this.Document.DisableAllViewMans( ViewManEnableToggleFlags.UIOnly | ViewManEnableToggleFlags.EnableClipping);
+                            bool disableBool            = this.Document.DisableAllViewMans( ViewManEnableToggleFlags.None | ViewManEnableToggleFlags.None);
 
                             if ( eventArgs.Data is BaseRoofShape)
                             {
@@ -3396,7 +3396,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 {
                     MessageBox.Show( ResourceHelper.GetString( "IDS_ConvertInStatus_Info"), null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information);
 
-                    bool disableBool            = doc.DisableAllViewMans( ViewManEnableToggleFlags.UIOnly);
+                    bool disableBool            = doc.DisableAllViewMans( ViewManEnableToggleFlags.None);
 
                     foreach ( BaseObject baseObject in elements)
                     {
@@ -3454,7 +3454,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             bool cooling        = false;
             try
             {
-                cooling         = eventArgs.Document.DisableAllViewMans( ViewManEnableToggleFlags.UIOnly);
+                cooling         = eventArgs.Document.DisableAllViewMans( ViewManEnableToggleFlags.None);
 
                 if ( BaseRoofShape.roofsToConvert != null)
                 {
@@ -3490,7 +3490,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             bool cooling        = false;
             try
             {
-                cooling         = eventArgs.Document.DisableAllViewMans( ViewManEnableToggleFlags.UIOnly);
+                cooling         = eventArgs.Document.DisableAllViewMans( ViewManEnableToggleFlags.None);
 
                 eventArgs.Document.Remove( this);
             }

@@ -667,7 +667,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
                         // Views are paused while all surfaces are updated. The finally block turns
                         // them back on only if this call paused them.
-                        L_ViewMansDisabled = aDoc.DisableAllViewMans(ViewManEnableToggleFlags.NonWYSIWYG);
+                        L_ViewMansDisabled = aDoc.DisableAllViewMans(ViewManEnableToggleFlags.None);
 
                         BaseRoofShape aRoof = surface.FindParent(typeof(BaseRoofShape)) as BaseRoofShape;
                         if (aRoof == null)
@@ -735,7 +735,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         public override bool IsMutableBy(Modifications modification)
         {
             // Only material application can change this element.
-            if (FlagSet.AnyFlagsSet(modification, Modifications.ApplyMaterial))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.AssignProperties))
                 return true;
             return false;
         }
