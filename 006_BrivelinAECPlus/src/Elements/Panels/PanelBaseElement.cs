@@ -128,7 +128,7 @@ namespace Brivelin.AECPlus.Elements.Panels
             base.OnBaseObjectNotification(eventArgs);
 
             if ((eventArgs.Description == BaseObjectEventDescription.AttributeChanged) ||
-                (eventArgs.Description == BaseObjectEventDescription.DocumentInserted))
+                (eventArgs.Description == BaseObjectEventDescription.ObjectDocInserted))
             {
                 if ((this.Parent == eventArgs.Sender) && this.IsTreeElement && !this.Parent.IsTreeElement)
                 {
