@@ -395,7 +395,7 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                 if (roofCrease.tempGlobalMatrix == null)
                 {
-                    roofCrease.VL();
+                    roofCrease.CalcCurrentMatrix();
                 }
                 Crease crease = roofCrease.CreaseProperties.Data;
                 Vector3 a = roofCrease.tempGlobalMatrix.MultNormalNotNormalize(new Vector3(0.0, 1.0, 0.0));

@@ -410,7 +410,7 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                 // The crease's global matrices are needed below. VL is called only when they have
                 // not been built yet.
-                baseRoofCrease.VL();
+                baseRoofCrease.CalcCurrentMatrix();
             }
             PlanePN T_plane = new PlanePN(new Vector3(), new Vector3(0.0, 0.0, 1.0));
             Vector3 v = new Vector3(1.0, 0.0, 0.0);
@@ -457,7 +457,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             if (baseRoofCrease.tempGlobalMatrix == null)
             {
-                baseRoofCrease.VL();
+                baseRoofCrease.CalcCurrentMatrix();
             }
             PlanePN T_plane = new PlanePN(new Vector3(), new Vector3(0.0, 0.0, 1.0));
             IIBaseObjectEnumerator enumerator = baseObjectCollList.GetEnumerator();
@@ -502,8 +502,8 @@ namespace Brivelin.AECPlus.BatiRoof
         {
             // Both crease setup calls run unconditionally, so the rays below are built in fresh
             // crease matrices.
-            baseRoofCrease.VL();
-            baseRoofCrease.EL();
+            baseRoofCrease.CalcCurrentMatrix();
+            baseRoofCrease.ComputeRoofSurfaceParameters();
             BaseObjectCollList baseObjectCollList4 = new BaseObjectCollList();
             RayXYZArray rayXYZArray2 = GetRafterRays(baseRoofCrease, baseObjectCollList);
             RayXYZArray rayXYZArray3 = GetRafterRays(baseRoofCrease, baseObjectCollList2);
@@ -568,7 +568,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     RayXYZArray rafterAxisList = baseRoofCrease.tempRafterAxisList;
                     if (rafterAxisList != null && rafterAxisList.Count >= 1)
                     {
-                        IEnumerator enumerator = baseRoofCrease.YL(true).Rays.GetEnumerator();
+                        IEnumerator enumerator = baseRoofCrease.DachflaechenKantenToC1_lokCoordAlt(true).Rays.GetEnumerator();
                         while (enumerator.MoveNext())
                         {
                             GarmeZoEdge garmeZoEdge = ((RayXYZ)enumerator.Current).Tag as GarmeZoEdge;

@@ -37,7 +37,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 while (surfaceEnumerator.MoveNext())
                 {
                     GarmeZoSurface surface = (GarmeZoSurface)surfaceEnumerator.Current;
-                    RayXYZArray surfaceRays = crease.L(rays, surface);
+                    RayXYZArray surfaceRays = crease.ClippAxisList(rays, surface);
                     if (surfaceRays != null)
                     {
                         IEnumerator rayEnumerator = surfaceRays.Rays.GetEnumerator();
@@ -276,7 +276,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     RayXYZ rafterRay = (RayXYZ)rafterEnumerator.Current;
                     RafterPlacement tag = rafterRay.Tag as RafterPlacement;
                     BaseNcBeamProperties beamProperties = new BaseNcBeamProperties(tag.Rafter.BeamProperties, tag.Node);
-                    BeamRafter rafter = crease.T(hz.Document, beamProperties);
+                    BeamRafter rafter = crease.CreateRafter(hz.Document, beamProperties);
                     int childIndex = beamArea.AddChildElement(rafter, false);
                 }
                 return beamArea;
@@ -303,7 +303,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 // transformed, because both read these temp fields.
                 crease.tempGlobalMatrix = BaseBeamArea.YL(crease);
                 crease.tempGlobalMatrixInv = Matrix34.Invert(crease.tempGlobalMatrix);
-                crease.EL();
+                crease.ComputeRoofSurfaceParameters();
                 double tolerance = 0.0001;
                 RayXYZArray localRays = new RayXYZArray();
                 IEnumerator rayEnumerator = rays.Rays.GetEnumerator();

@@ -337,7 +337,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                 {
                     // Rafters that belong to a crease are made by the crease, so they take its
                     // rafter section and name.
-                    currentBeam = rafterCrease.T(Document, beamMatrix, AxisLength, beamProps);
+                    currentBeam = rafterCrease.CreateRafter(Document, beamMatrix, AxisLength, beamProps);
                 }
                 
                 if (currentBeam != null)
@@ -361,7 +361,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                         else
                         {
                             //Rafter ersetzen
-                            BeamRafter realBeam = rafterCrease.T(Document, beamMatrix, AxisLength, beamProps);
+                            BeamRafter realBeam = rafterCrease.CreateRafter(Document, beamMatrix, AxisLength, beamProps);
                             // The crease is recorded for undo before it is removed and rebuilt.
                             // The undo entry must exist before the tree changes.
                             TreeUndoEntry locTA = new TreeUndoEntry(document, CyCore.UndoRedo.UndoManager.UndoType.Model, undoText);
@@ -382,7 +382,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                             {
                                 RafterPlacement il = ray.Tag as RafterPlacement;
                                 BaseNcBeamProperties trimmerProps = new BaseNcBeamProperties(il.Rafter.BeamProperties, il.Node);
-                                BeamRafter trimmer = rafterCrease.T(document, trimmerProps);
+                                BeamRafter trimmer = rafterCrease.CreateRafter(document, trimmerProps);
                                 trimmer.Document = Document;
                                 trimmer.ConstructSolidGeometry();
                                 // Both trimmers and jack rafters are added under the surface. The

@@ -443,7 +443,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                         {
                             RafterPlacement rafterTag = ray.Tag as RafterPlacement;
                             BaseNcBeamProperties xlProps = new BaseNcBeamProperties( rafterTag.Rafter.BeamProperties, rafterTag.Node );
-                            BeamRafter beamrafter = bCrease.T( document, xlProps );
+                            BeamRafter beamrafter = bCrease.CreateRafter( document, xlProps );
                             beamrafter.Document = Document;
                             beamrafter.ConstructSolidGeometry();
                             baseBeamarea.AddChildElement( beamrafter, false );

@@ -475,8 +475,8 @@ namespace Brivelin.AECPlus.Elements.Beams
                     sparren.Add(this);
                     // These two calls on the crease come before the structure is queried and must
                     // stay in this order ahead of P.
-                    roofCrease.EL();
-                    roofCrease.VL();
+                    roofCrease.ComputeRoofSurfaceParameters();
+                    roofCrease.CalcCurrentMatrix();
                     // Only this rafter is passed in, and only the first resulting ray is used.
                     RayXYZArray raysCenter = structure.P(roofCrease, sparren);
                     if (raysCenter.Rays.Count > 0)
