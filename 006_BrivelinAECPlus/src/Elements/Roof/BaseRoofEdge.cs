@@ -67,7 +67,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
     /// <param name="edge"></param>
     /// <returns></returns>
     public static NcNode GetNodeUnderEdge(GarmeZoEdge edge) {
-      return RoofStaticalStructure.GetNodeUnderEdge(edge);
+      return RoofStaticalStructure.GetNcNode(edge);
     }
   }
 }
