@@ -273,7 +273,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                                     poly,
                                     new LineProperties(),
                                     new FillProperties(),
-                                    V2DObjectBehaviorFlags.AllFlags);
+                                    V2DObjectBehaviorFlags.All);
                             }
                         }
                     }

@@ -298,7 +298,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
       if ((viewMan != null) && (viewMan is ViewManTopView))
       {
         // the plan vieman requires the poly3 to be showen correctly
-        viewMan.InsertPoly3(this, mPoly, new LineProperties(), new FillProperties(), V2DObjectBehaviorFlags.WorldSystem|V2DObjectBehaviorFlags.Transform);
+        viewMan.InsertPoly3(this, mPoly, new LineProperties(), new FillProperties(), V2DObjectBehaviorFlags.WorldSystem|V2DObjectBehaviorFlags.Transformable);
       }
     }
 

@@ -290,7 +290,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 				{
 					Brivelin.CyCore.V2D.MarkerProperties mprop=new MarkerProperties();
 					mprop.MarkerColor=Color.Blue;
-					viewMan.InsertPoint(this, l3.p1, mprop, V2DObjectBehaviorFlags.beSelectable |V2DObjectBehaviorFlags.beNotMovableInHistoryContext );
+					viewMan.InsertPoint(this, l3.p1, mprop, V2DObjectBehaviorFlags.Selectable |V2DObjectBehaviorFlags.beNotMovableInHistoryContext );
 					viewMan.InsertLineSegment(this, l3.p1, l3.p2, new LineProperties(.5f,Color.Blue), V2DObjectBehaviorFlags.beNotMovableInHistoryContext);
 				}
 			} 

@@ -1684,7 +1684,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
                                 if ( garmeZoSurface != null)
                                 {
-                                    viewMan.InsertPoly3Ex( this, new Poly3Ex( garmeZoSurface), new LineProperties(), new FillProperties(), V2DObjectBehaviorFlags.Mask);
+                                    viewMan.InsertPoly3Ex( this, new Poly3Ex( garmeZoSurface), new LineProperties(), new FillProperties(), V2DObjectBehaviorFlags.All);
                                     if ( garmeZoSurface.Holes != null)
                                     {
 	                                    foreach ( Poly3 polygon in garmeZoSurface.Holes)
@@ -1695,7 +1695,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 	                                        if ( sss != null)
 	                                        {
 	                                            if ( sss.IsFromDormer)
-	                                                viewMan.InsertPoly3Ex( this, new Poly3Ex( polygon), new LineProperties(), new FillProperties(), V2DObjectBehaviorFlags.Mask);
+	                                                viewMan.InsertPoly3Ex( this, new Poly3Ex( polygon), new LineProperties(), new FillProperties(), V2DObjectBehaviorFlags.All);
 	                                        }
 	                                    }
                                     }

@@ -337,7 +337,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                                 aLine.p1,
                                 aLine.p2,
                                 new LineProperties(),
-                                V2DObjectBehaviorFlags.Dimension | V2DObjectBehaviorFlags.HatchClickable
+                                V2DObjectBehaviorFlags.HasDimensions | V2DObjectBehaviorFlags.HatchClickable
                                 );
                         }
                     }

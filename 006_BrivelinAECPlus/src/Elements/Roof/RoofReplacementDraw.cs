@@ -303,7 +303,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 {
                     foreach (RayXYZ aLine in aCutLines.Rays)
                     {
-                        aVM.InsertLineSegment(this.aElem, aLine.Org, aLine.End, aProp.RoofPitchLineProps, V2DObjectBehaviorFlags.Select);
+                        aVM.InsertLineSegment(this.aElem, aLine.Org, aLine.End, aProp.RoofPitchLineProps, V2DObjectBehaviorFlags.Selectable);
                     }
                 }
             }
