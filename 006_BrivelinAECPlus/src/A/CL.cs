@@ -1,6 +1,7 @@
 using Brivelin.CyCore.Collections;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
+using Brivelin.CyMath.Geo3D;
 using Brivelin.CyNcStruct.Lib3D;
 
 using Brivelin.AECPlus.Elements.Beams;

@@ -3,6 +3,7 @@ using System.Runtime.Serialization;
 using Brivelin.CyCore;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
+using Brivelin.CyMath.Geo3D;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Collections;
 using Brivelin.AECPlus.Elements.Common;

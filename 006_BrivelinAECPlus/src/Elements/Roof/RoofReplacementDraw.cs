@@ -13,6 +13,7 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyAEC;
+using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Roof;
 
 using Brivelin.CySolid;
