@@ -3,6 +3,7 @@ using System.Collections;
 using Brivelin.AECPlus.Elements;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
+using Brivelin.CyCore.V2D;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
