@@ -124,7 +124,7 @@ namespace Brivelin.AECPlus.BatiRoof
    {
     if (TestCollisonOfTwoElements(beam, purlin))
     {
-                  NcPage ncPage = new NcPage(purlin.Bough, eRefPageTyp.Bottom1, false);
+                  NcPage ncPage = new NcPage(purlin.Bough, eRefPageTyp.eBottom, false);
                   Matrix34 m = ncPage.matrix;
      // The four lists are filled in step and indexed by the same i, so they must stay the same
      // length as listSortPurlins.
@@ -420,8 +420,8 @@ namespace Brivelin.AECPlus.BatiRoof
    {
     return false;
    }
-   NcPage page = new NcPage(boardCut, eRefPageTyp.Left1, false);
-   NcPage page1 = new NcPage(neighbour, eRefPageTyp.Left1, false);
+   NcPage page = new NcPage(boardCut, eRefPageTyp.eLeft, false);
+   NcPage page1 = new NcPage(neighbour, eRefPageTyp.eLeft, false);
    NcPage page2 = null;
    RayXYZ ray1 = page.GetRay(page.sizeY * 0.5, 0.0);
    RayXYZ ray2 = page1.GetRay(page1.sizeY * 0.5, 0.0);
@@ -447,7 +447,7 @@ namespace Brivelin.AECPlus.BatiRoof
    if (Util.Abs(z.z) > 1.0E-05)
     return false;
    if (otherBoardCut != null)
-    page2 = new NcPage(otherBoardCut, eRefPageTyp.Left1, false);
+    page2 = new NcPage(otherBoardCut, eRefPageTyp.eLeft, false);
    Vector3[] points = new Vector3[4];
    PlanePN plane1 = page.GetPlaneXY(0.0);
    PlanePN plane2 = page.GetPlaneXY(page.sizeZ);

@@ -182,11 +182,11 @@ namespace Brivelin.AECPlus.BatiRoof
                                 {
                                     if (vector.z > 0.001)
                                     {
-                                        this.PlaceJointSaw(eRefPageTyp.AbsTop, current, 0, neighbour, ref flag);
+                                        this.PlaceJointSaw(eRefPageTyp.eTop, current, 0, neighbour, ref flag);
                                     }
                                     else
                                     {
-                                        this.PlaceJointSaw(eRefPageTyp.AbsBottom, current, 0, neighbour, ref flag);
+                                        this.PlaceJointSaw(eRefPageTyp.eBottom, current, 0, neighbour, ref flag);
                                     }
                                 }
                             }
@@ -208,11 +208,11 @@ namespace Brivelin.AECPlus.BatiRoof
                                 {
                                     if (vector.z > 0.001)
                                     {
-                                        this.PlaceJointSaw(eRefPageTyp.AbsBottom, current, 1, neighbour, ref flag);
+                                        this.PlaceJointSaw(eRefPageTyp.eBottom, current, 1, neighbour, ref flag);
                                     }
                                     else
                                     {
-                                        this.PlaceJointSaw(eRefPageTyp.AbsTop, current, 1, neighbour, ref flag);
+                                        this.PlaceJointSaw(eRefPageTyp.eTop, current, 1, neighbour, ref flag);
                                     }
                                 }
                             }

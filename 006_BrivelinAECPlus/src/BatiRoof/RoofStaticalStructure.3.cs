@@ -126,7 +126,7 @@ namespace Brivelin.AECPlus.BatiRoof
                         paraBarefacedVert.dBackCut = crease.RafterRidgeCutProjection;
                         paraBarefacedVert.dDrillDia = 0.0;
                         paraBarefacedVert.iLocation = paraBaseSaw.RL;
-                        paraBarefacedVert.refPage = eRefPageTyp.topPage;
+                        paraBarefacedVert.refPage = eRefPageTyp.eTop;
                         // Only a node whose lap joint was actually placed is removed. Every other
                         // node still receives the fallback cut against the neighbour plane below.
                         if (T_node.CNC_PlaceMachineOperation(paraBarefacedVert.New_CNC(), paraBarefacedVert.locPt) != null)
@@ -331,7 +331,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 }
                                 else
                                 {
-                                    NcPage nc = new NcPage(T_NcNode, eRefPageTyp.frontPage, true);
+                                    NcPage nc = new NcPage(T_NcNode, eRefPageTyp.eFront, true);
                                     // The first node's local X axis is taken into the element's
                                     // front-page frame. Its y sign picks the element face nearer
                                     // to the rafters, ±half of sizeY. The sign rule is reversed

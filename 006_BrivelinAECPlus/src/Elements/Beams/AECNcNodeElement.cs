@@ -394,7 +394,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 		{
 			try
 			{
-				NcPage page = new NcPage(Bough, eRefPageTyp.Auto, true);
+				NcPage page = new NcPage(Bough, eRefPageTyp.eNULL, true);
 				// The ray runs along the page at half its width and at plus or minus half its
 				// height, i.e. along the centre of the upper or lower face.
 				return page.GetRay(page.sizeY * 0.5, page.sizeZ * 0.5);
@@ -413,7 +413,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 		{
 			try
 			{
-				NcPage page = new NcPage(Bough, eRefPageTyp.Auto, true);
+				NcPage page = new NcPage(Bough, eRefPageTyp.eNULL, true);
 				return page.GetRay(page.sizeY * 0.5, -page.sizeZ * 0.5);
 			}
 			catch (Exception ex)
@@ -822,7 +822,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 				{
 					return false;
 				}
-				NcPage page = new NcPage(Bough, eRefPageTyp.Front, true);
+				NcPage page = new NcPage(Bough, eRefPageTyp.eFront, true);
 				matrix = page.matrix;
 				boxSize = new Vector3(page.sizeX, page.sizeY, page.sizeZ);
 				return true;

@@ -217,7 +217,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 
         public override RayXYZ GetMeasurementLineOnTop()
         {
-            NcPage page = new NcPage(Bough, eRefPageTyp.Unknown);
+            NcPage page = new NcPage(Bough, eRefPageTyp.eNULL);
 
             // The first Solid or Wire client with a known page type gives the Y offset of the
             // measurement line.
@@ -229,7 +229,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                     continue;
                 }
 
-                if (node.RefPageTyp != eRefPageTyp.Unknown)
+                if (node.RefPageTyp != eRefPageTyp.eNULL)
                 {
                     nc = node;
                     break;
@@ -623,7 +623,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                         // their rafter thickness. This matches the underside of the rafters.
                         if (properties.BotGroove)
                         {
-                            NcPage page = new NcPage(bough, eRefPageTyp.Unknown);
+                            NcPage page = new NcPage(bough, eRefPageTyp.eNULL);
                             var src = page.matrix.MultPoint(new Vector3(0.2, 0,
                                                                        -0.5*page.sizeZ));
                             var deepPlane1 = plane1.Clone() as PlanePN;

@@ -77,10 +77,10 @@ namespace Brivelin.AECPlus.Elements.Beams
 
                 NcPage[] segments = new NcPage[]
                                     {
-                                        new NcPage( toBeSeperatedPage.Parent, eRefPageTyp.left),
-                                        new NcPage( toBeSeperatedPage.Parent, eRefPageTyp.bottom),
-                                        new NcPage( toBeSeperatedPage.Parent, eRefPageTyp.right),
-                                        new NcPage( toBeSeperatedPage.Parent, eRefPageTyp.top)
+                                        new NcPage( toBeSeperatedPage.Parent, eRefPageTyp.eLeft),
+                                        new NcPage( toBeSeperatedPage.Parent, eRefPageTyp.eBottom),
+                                        new NcPage( toBeSeperatedPage.Parent, eRefPageTyp.eRight),
+                                        new NcPage( toBeSeperatedPage.Parent, eRefPageTyp.eTop)
                                     };
 
                 // Start value 1e+99 ensures the first of the four faces always becomes the
@@ -379,7 +379,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 while (en.MoveNext())
                 {
 
-                    NcPage beamPage = new NcPage((en.Current as AECNcNodeElement).Bough, eRefPageTyp.Center);
+                    NcPage beamPage = new NcPage((en.Current as AECNcNodeElement).Bough, eRefPageTyp.eCenter);
 
 
                     RayXYZ topEnd = beamPage.GetRay(0, 0);
@@ -396,7 +396,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                     {
                         AECNcNodeElement beam = bo as AECNcNodeElement;
 
-                        NcPage beamPage = new NcPage(beam.Bough, eRefPageTyp.Center);
+                        NcPage beamPage = new NcPage(beam.Bough, eRefPageTyp.eCenter);
                         RayXYZ topEnd = beamPage.GetRay(0, 0);
                         topEnd.Tag = beamPage;
 

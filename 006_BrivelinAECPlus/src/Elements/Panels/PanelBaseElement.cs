@@ -751,7 +751,7 @@ namespace Brivelin.AECPlus.Elements.Panels
 
                 // The back view page gives the panel's local frame. Openings are moved into it, so
                 // the cutting plane z = 0 and the cutter axis can be set up in local terms.
-                NcPage page = new NcPage(node, CyNcStruct.eRefPageTyp.view_back);
+                NcPage page = new NcPage(node, CyNcStruct.eRefPageTyp.eBack);
 
                 Plane p = new Plane(page.matrix.MultNormalNotNormalize(new Vector3(0, 0, 1)),
                                     page.matrix.Origin);
@@ -856,7 +856,7 @@ namespace Brivelin.AECPlus.Elements.Panels
                 var top = new List<CyMath.Geo3D.Poly3Ex>();
 
 
-                NcPage page          = new NcPage(this.Bough, CyNcStruct.eRefPageTyp.view_back);
+                NcPage page          = new NcPage(this.Bough, CyNcStruct.eRefPageTyp.eBack);
                 Matrix34 matBack     = page.matrix;
                 Vector3 topPoint     = matBack.Origin;
                 Plane top_Plane      = new Plane(matBack.MultNormalNotNormalize(new Vector3(0, 0, 1)) * -1.0,
@@ -979,7 +979,7 @@ namespace Brivelin.AECPlus.Elements.Panels
         {
             try
             {
-                NcPage page                  = new NcPage(this.Bough, CyNcStruct.eRefPageTyp.WorldXY);
+                NcPage page                  = new NcPage(this.Bough, CyNcStruct.eRefPageTyp.PlaneXY);
                 RayXYZ topLtoR               = page.GetRay(0, 0.5 * page.sizeZ);
                 if (!top)
                     topLtoR                  = page.GetRay(0, -(0.5 * page.sizeZ));

@@ -143,7 +143,7 @@ namespace DortaRo.Elements.BarTools
                 barEle.Bough.Tag = point.Clone() as Vector3;
                 if (CurrentViewMap.ViewMan is ViewMan2D)
                 {
-                    var page = new NcPage(barEle.Bough, eRefPageTyp.xyPlane,  false);
+                    var page = new NcPage(barEle.Bough, eRefPageTyp.PlaneXY,  false);
                     RayXYZ pageRay = page.GetRay(0, 0);
                     var wcsXY = CurrentViewMap.WCtoDC(point);
                     Ray worldRay = (CurrentViewMap as ViewMapGeo).GetViewRay(wcsXY);

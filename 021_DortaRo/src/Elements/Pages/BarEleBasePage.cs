@@ -156,7 +156,7 @@ namespace DortaRo.Elements.Pages
                 if (this.ele != null)
                 {
                     this.eleProp = this.ele.NcBaseProperties.Clone() as BarNcBaseProperties;
-                    this.page3D = new NcPage(answerObj.Bough, eRefPageTyp.eTyp1PageBottom, true);
+                    this.page3D = new NcPage(answerObj.Bough, eRefPageTyp.eBottom, true);
                     this.CS_DirCurMove[0] = answerObj.GetCrosssectionCenterMovement(0);
                     this.CS_DirCurMove[1] = answerObj.GetCrosssectionCenterMovement(1);
                     this.CS_DirCurMove[2] = answerObj.GetCrosssectionCenterMovement(2);

@@ -10,7 +10,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.BlockingGroove
 		/// </summary>
 		public int				RL           =0;		// Zuschnitt 
 		public double 			dBevel       =0; 		// Plattenwinkel
-		public Brivelin.CyNcStruct.eRefPageTyp		refPage = Brivelin.CyNcStruct.eRefPageTyp.iTop;
+		public Brivelin.CyNcStruct.eRefPageTyp		refPage = Brivelin.CyNcStruct.eRefPageTyp.eTop;
 		public int				iGrvSide     =1;		// Schwalbenschwanznut Aussenansicht
 		public int				iGrvOpp      =1;		// Schwalbenschwanznut gegenüberliegende Seite
 

@@ -13,7 +13,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Drilling
         /// <summary>
         /// Drillings refer to the front page unless a caller changes it.
         /// </summary>
-        public eRefPageTyp refPage = eRefPageTyp.RPT_FRONT;
+        public eRefPageTyp refPage = eRefPageTyp.eFront;
         public double dDepth=0.1, dDrillDia=0.010;
 
         public double Length

@@ -18,7 +18,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.MortiseTenon
 		public double 			dDepth       =0.04;		// Tiefe
 		public double             dTenLength   =0.08;     // Zapfenlänge
 		public double 			dBackCut     =0.01;     // Aussparung an Rückseite
-		public Brivelin.CyNcStruct.eRefPageTyp		refPage = Brivelin.CyNcStruct.eRefPageTyp.iTop;
+		public Brivelin.CyNcStruct.eRefPageTyp		refPage = Brivelin.CyNcStruct.eRefPageTyp.eTop;
 
 		public double Length{	get{return locPt.x;}
 			set{locPt.x=value;}}
