@@ -100,7 +100,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     return null;
                 }
                 Matrix34 mat = Matrix34.FromTwoPoints(axis.Org, axis.End);
-                NcNode ncNode = new NcTree().Root.CreateBeamNode(true, ResourceHelper.GetString(ResourceConstString.InstantBeam), mat,eAxisPosture.eaxPtX, axis.Dir.Length, tiePiecePool.TiePiecProp.Width, tiePiecePool.TiePiecProp.Height, 0);
+                NcNode ncNode = new NcTree().Root.CreateBeamNode(true, ResourceHelper.GetString(ResourceConstString.InstantBeam), mat,eAxisPosture.eXPos, axis.Dir.Length, tiePiecePool.TiePiecProp.Width, tiePiecePool.TiePiecProp.Height, 0);
                 if (ncNode != null)
                 {
                     // Type 10010 marks tie-piece beam nodes; the tag keeps the axis so the pool

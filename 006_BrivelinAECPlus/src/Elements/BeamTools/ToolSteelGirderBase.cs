@@ -132,11 +132,11 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 
                 // AxisPosture is forced to X on both the stored and the cloned properties before
                 // the girder is built.
-                sCurrentProperties.AxisPosture = eAxisPosture.X;
+                sCurrentProperties.AxisPosture = eAxisPosture.eXPos;
                 Line3 axis = new Line3( P1, P2 );
                 Matrix34 m = GetBeamMatrix( axis );
                 BaseSteelGirderProperties p = sCurrentProperties.Clone() as BaseSteelGirderProperties;
-                p.AxisPosture = eAxisPosture.X;
+                p.AxisPosture = eAxisPosture.eXPos;
 
 
 

@@ -603,7 +603,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                     // relative to the axis.
                     NcNode bough = new NcTree().Root.CreateBeamNode(true,
                                                                     properties.Name, ray,
-                                                                    eAxisPosture.Y,
+                                                                    eAxisPosture.eYPos,
                                                                     properties.Width,
                                                                     properties.Height, 0, 0);
                     if (bough != null)

@@ -39,7 +39,7 @@ namespace DortaRo.Elements.BarElements
     {
       // The new beam node starts at length 1.0, width 0.1 and height 0.2 with a centred axis, the
       // same figures ReadDefaults falls back to when an option is missing.
-      Bough = new NcTree().Root.CreateBeamNode(true, "", new Matrix34(), eAxisPosture.CENTER, 1.0, 0.1, .2, 0x1);
+      Bough = new NcTree().Root.CreateBeamNode(true, "", new Matrix34(), eAxisPosture.eCenter, 1.0, 0.1, .2, 0x1);
 
       if (createDefaultMaterials)
       {
