@@ -356,8 +356,8 @@ namespace Brivelin.AECPlus.BatiRoof
 				// width and height.
 				if(props.TrimmerJoistRafterHeight)
 				{
-					joistWidth = win.ParentRoofCrease.GetWoodDimension(RoofComponentType.eRafter, false);
-					joistHeight = win.ParentRoofCrease.GetWoodDimension(RoofComponentType.eRafter, true);
+					joistWidth = win.ParentRoofCrease.GetWoodDimension(RoofComponentType.Rafter, false);
+					joistHeight = win.ParentRoofCrease.GetWoodDimension(RoofComponentType.Rafter, true);
 				}
 				double spaceLeft = 0.0, spaceRight = 0.0, spaceTop = 0.0, spaceBottom = 0.0;
 				RoofCrease.GetTrimmerSpaces(win, joistHeight, ref spaceLeft, ref spaceRight, ref spaceTop, ref spaceBottom);

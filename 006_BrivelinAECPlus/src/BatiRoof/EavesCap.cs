@@ -244,7 +244,7 @@ namespace Brivelin.AECPlus.BatiRoof {
                 // GetDistanceTo returns a cross product that is not normalised.
                 var rasterSpikeLength = -cMember.GetDistanceTo(d);
                 rasterSpikeLength = rasterSpikeLength / 100.0;
-                if ((Rafter.CutType2 != eRafterCutType.eNone) 
+                if ((Rafter.CutType2 != eRafterCutType.eNoCut) 
                     && (Rafter.CutType1 != eRafterCutType.eHorizontal)) {
                     // A second cut point is added only when the spike ends more than 1 mm above
                     // the rafter underside. Otherwise the spike line is intersected with the
@@ -285,7 +285,7 @@ namespace Brivelin.AECPlus.BatiRoof {
                 // With a vertical cut, the end line is tilted to the parent crease pitch, but only
                 // when cos of that pitch is not near zero. With any other ridge type the type is
                 // reset to eNone and a plain vertical line is used.
-                if (RafterRidgeType == eRafterRidgeType.eVerticalCut) {
+                if (RafterRidgeType == eRafterRidgeType.eVertial) {
                     var larrLn5End = LayerDistance + SectionWidth;
                     larrLineList5 = new Line2(larrLn5End, 0.0, larrLn5End, 1.0);
                     var tmpLn4Start = new Vector2();

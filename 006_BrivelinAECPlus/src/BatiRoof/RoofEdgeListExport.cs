@@ -26,7 +26,7 @@ namespace Brivelin.AECPlus.BatiRoof {
             // writer with the list already built.
             if (exportMode == ExportMode.eCreate) {
 				if (!GetExportFile())
-					return ExportError.eFile;
+					return ExportError.PrintErrorExportFile;
 			}
 			return base.Write(exportMode);
         }

@@ -297,7 +297,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 L(edge, nodes, T_PlaneP1, null, RafterRidgeYCut, levelZ);
                                 break;
                             }
-                            if (crease.RafterRidgeType == eRafterRidgeType.Vertical)
+                            if (crease.RafterRidgeType == eRafterRidgeType.eVertial)
                             {
                                 PlaceRidgeLapJoints(crease, edge, nodes, levelZ);
                             }

@@ -70,12 +70,12 @@ namespace Brivelin.AECPlus.BatiRoof
 
                 BBox3 wHoleBBox3 = wHolePoly.GetBBox();
 
-                double wWidth_Trimmer_Rafter_Top = wCrease.GetWoodDimension(RoofComponentType.ERoofRafter, false);
-                double wHeight_Trimmer_Rafter_Top = wCrease.GetWoodDimension(RoofComponentType.ERoofRafter, true);
+                double wWidth_Trimmer_Rafter_Top = wCrease.GetWoodDimension(RoofComponentType.Rafter, false);
+                double wHeight_Trimmer_Rafter_Top = wCrease.GetWoodDimension(RoofComponentType.Rafter, true);
                 // The packed piece defaults also come from the rafter dimensions, until the
                 // replacement overrides them.
-                double wWidth_Trimmer_Joist_Top = wCrease.GetWoodDimension(RoofComponentType.ERoofRafter, false);
-                double wHeight_Trimmer_Joist_Top = wCrease.GetWoodDimension(RoofComponentType.ERoofRafter, true);
+                double wWidth_Trimmer_Joist_Top = wCrease.GetWoodDimension(RoofComponentType.Rafter, false);
+                double wHeight_Trimmer_Joist_Top = wCrease.GetWoodDimension(RoofComponentType.Rafter, true);
 
                 // A tie piece replacement first takes its sizes from the first tie piece of the
                 // crease. If the crease has no tie pieces, the rafter sizes stay.

@@ -29,7 +29,7 @@ namespace Brivelin.AECPlus.BatiRoof {
 
             if (exportMode == ExportMode.eCreate) {
 				if (!GetExportFile())
-					return ExportError.eFile;
+					return ExportError.PrintErrorExportFile;
 			}
 			return base.Write(exportMode);
         }

@@ -32,7 +32,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			WoodenPartListData data = this.Props as WoodenPartListData;
 			if (data == null)
 			{
-                return ExportError.UndefinedError;
+                return ExportError.PrintErrorUnKnown;
 			}
 
             WoodenPartListInfo woodInfo = new WoodenPartListInfo(withPanels, data.RoofCollection,data.RestCollection);
@@ -40,7 +40,7 @@ namespace Brivelin.AECPlus.BatiRoof
             // A null or empty list is reported as NoMatchingData and nothing is written.
             if (list == null || list.Count <= 0)
 			{			
-                return  ExportError.NoMatchingData;
+                return  ExportError.NoData;
 			}
 
             genericExportList = list;
@@ -48,7 +48,7 @@ namespace Brivelin.AECPlus.BatiRoof
             // is returned as well.
             if (exportMode == ExportMode.Default && !this.GetExportFile())
 			{
-                return ExportError.NoMatchingData;
+                return ExportError.NoData;
 			}
             return base.Write(exportMode);
         }

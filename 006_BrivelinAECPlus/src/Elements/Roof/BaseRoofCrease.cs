@@ -988,7 +988,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 Brivelin.AECPlus.BatiRoof.Crease crease = this.CreaseProperties.Data;
 
                 // stippt-/sichtbereite einstellungsfreie Bauteile
-                if (crease.Typ == eCreaseTyp.NotUsed || crease.Typ == eCreaseTyp.Line)
+                if (crease.Typ == eCreaseTyp.NotUsed || crease.Typ == eCreaseTyp.Linear)
                     return;
 
                 int curRoofBattensNum = 0;

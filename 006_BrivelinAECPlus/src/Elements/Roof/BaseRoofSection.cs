@@ -122,7 +122,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 							crease.TiePieces.Clear();
 							if(!makeCB)
 							{
-								if(StandardCrease.IsComponentUsed(RoofComponentType.eCollarBeam))
+								if(StandardCrease.IsComponentUsed(RoofComponentType.CollarBeam))
 								{
 									// A collar beam qualifies either when ties are used and the
 									// crease has purlins, or when the crease top (Height plus
@@ -132,7 +132,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 									{
 										makeCB=true;
 									}
-									else if(crease.Height+crease.SectionHeight>StandardCrease.CollarBeamHeightBE+StandardCrease.GetWoodDimension(RoofComponentType.eCollarBeam,true))
+									else if(crease.Height+crease.SectionHeight>StandardCrease.CollarBeamHeightBE+StandardCrease.GetWoodDimension(RoofComponentType.CollarBeam,true))
 									{
 										makeCB=true;
 									}
@@ -141,8 +141,8 @@ namespace Brivelin.AECPlus.Elements.Roof
 								{
 									crease.TiePieces.Add(new Brivelin.AECPlus.BatiRoof.TiePiece(crease,Brivelin.AECPlus.BatiRoof.eTiePieceType.eCollarBeam));
 									crease.TiePieces[0].Create=true;
-									crease.TiePieces[0].Width=StandardCrease.GetWoodDimension(RoofComponentType.eCollarBeam,false);
-									crease.TiePieces[0].Height=StandardCrease.GetWoodDimension(RoofComponentType.eCollarBeam,true);
+									crease.TiePieces[0].Width=StandardCrease.GetWoodDimension(RoofComponentType.CollarBeam,false);
+									crease.TiePieces[0].Height=StandardCrease.GetWoodDimension(RoofComponentType.CollarBeam,true);
 									// The collar beam's support height is its configured height
 									// less its own depth, so CollarBeamHeightBE marks its upper
 									// edge.
@@ -152,16 +152,16 @@ namespace Brivelin.AECPlus.Elements.Roof
 									// alignment at its constructor value.
 									switch(StandardCrease.CollarBeamOpt)
 									{
-										case eCollarBeamPos.eMiddle:
+										case eCollarBeamPos.Central:
 											crease.TiePieces[0].Alignment=Brivelin.AECPlus.BatiRoof.eTiePieceAlignment.eMiddle;
 											break;
 										case eCollarBeamPos.eDuplicate:
 											crease.TiePieces[0].Alignment=Brivelin.AECPlus.BatiRoof.eTiePieceAlignment.eDoubleSided;
 											break;
-										case eCollarBeamPos.eLeft:
+										case eCollarBeamPos.Left:
 											crease.TiePieces[0].Alignment=Brivelin.AECPlus.BatiRoof.eTiePieceAlignment.eLeft;
 											break;
-										case eCollarBeamPos.eRight:
+										case eCollarBeamPos.Right:
 											crease.TiePieces[0].Alignment=Brivelin.AECPlus.BatiRoof.eTiePieceAlignment.eRight;
 											break;
 									}

@@ -333,7 +333,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
 							// For outer cladding the soffit outlines are cut out of the face
 							// unless only the outer surface is wanted or there are no soffit
 							// outlines, in which case the whole face is copied.
-							if (options != eVisibleSurfaceOptions.OnlyOuterSurface && soffitPoly2List.Count > 0) {
+							if (options != eVisibleSurfaceOptions.OuterRoof && soffitPoly2List.Count > 0) {
 								outSoffitPoly2List = Poly2Clipper.Clip(Poly2Clipper.OperationType.Difference, new Poly2Ex(outPoly2), soffitPoly2List);
 							} else {
 								outSoffitPoly2List = new Poly2List();
