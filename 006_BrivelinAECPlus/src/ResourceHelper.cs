@@ -68,6 +68,22 @@ namespace Brivelin.AECPlus
 
 
 		/// <summary>
+		/// Gets a string by its hidden-string id (the key is the part's table entry).
+		/// </summary>
+		public static String GetString(int id)
+		{
+			return GetString(A.SL.L(id));
+		}
+
+		/// <summary>
+		/// Loads a bitmap by its hidden-string id and resizes it.
+		/// </summary>
+		public static Bitmap LoadBitmap(int id, int size)
+		{
+			return LoadBitmap(A.SL.L(id), size);
+		}
+
+		/// <summary>
 		/// Gets a guid loaded by ResourceManager
 		/// </summary>
 		public static Guid GetGuid(string guidName)
