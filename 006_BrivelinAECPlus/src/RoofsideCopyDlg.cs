@@ -17,7 +17,6 @@ using Brivelin.CyGUI.Drawing;
 using Brivelin.AECPlus.Elements.Roof;
 using Brivelin.AECPlus.BatiRoof;
 using Brivelin.CyNcStruct.Lib3D;
-using DoubleCollection = Brivelin.CyMath.Collections.DoubleList;
 
 
 namespace Brivelin.AECPlus

@@ -10,7 +10,6 @@ using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.MeltaBex;
 using Brivelin.AECPlus;
 using System.Runtime.Serialization;
-using DoubleCollection = Brivelin.CyMath.Collections.DoubleList;
 
 namespace Brivelin.AECPlus.Elements.Beams
 {

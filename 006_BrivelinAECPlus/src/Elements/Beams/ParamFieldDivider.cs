@@ -11,7 +11,6 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using System;
 using System.Runtime.Serialization;
-using DoubleCollection = Brivelin.CyMath.Collections.DoubleList;
 
 #region Class ParamFieldDivider
 

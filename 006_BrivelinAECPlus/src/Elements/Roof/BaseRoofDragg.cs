@@ -22,7 +22,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.CyCore.Tools;
 using Brivelin.CySolid;
 using Brivelin.CyMath.Collections;
-using DoubleCollection = Brivelin.CyMath.Collections.DoubleList;
 
 namespace Brivelin.AECPlus.Elements.Roof {
   /// <summary>

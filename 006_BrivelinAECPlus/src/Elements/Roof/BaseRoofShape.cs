@@ -48,7 +48,6 @@ using GarmeZo;
 using Brivelin.AECPlus.Elements.Common;
 
 using Brivelin.AECPlus.Elements.Beams;
-using DoubleCollection = Brivelin.CyMath.Collections.DoubleList;
 #endregion
 
 namespace Brivelin.AECPlus.Elements.Roof

@@ -23,7 +23,6 @@ using Brivelin.MeltaBex.Public;
 
 using Brivelin.AECPlus.GeoTools;
 using Brivelin.AECPlus.Tools;
-using DoubleCollection = Brivelin.CyMath.Collections.DoubleList;
 
 namespace Brivelin.AECPlus.Elements.Roof
 {

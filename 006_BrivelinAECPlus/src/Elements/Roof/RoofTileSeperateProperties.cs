@@ -20,7 +20,6 @@ using Brivelin.PrilaZo.Configuration;
 using Brivelin.CyAEC.Elements.Roof;
 
 using GarmeZo;
-using DoubleCollection = Brivelin.CyMath.Collections.DoubleList;
 
 namespace Brivelin.AECPlus.Elements.Roof
 {
