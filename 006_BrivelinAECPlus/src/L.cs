@@ -10,5 +10,18 @@ namespace Brivelin.AECPlus
         {
             return "#" + id;
         }
+
+        /// <summary>
+        /// The same table read as an array: each entry is its id as text.
+        /// </summary>
+        internal static readonly Table stl = new Table();
+
+        internal sealed class Table
+        {
+            public string this[int id]
+            {
+                get { return "#" + id; }
+            }
+        }
     }
 }
