@@ -210,7 +210,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     foreach (TimberPart part in timberList)
                     {
                         WoodenListBeam beam = new WoodenListBeam(part.NodeRef.Name);
-                        beam.L              = part;
+                        beam.partObj              = part;
                         double length       = part.Size.x;
                         double totalLength  = length * part.Cnt;
                         // Width and thickness are Size.y and Size.z times 100, so 0.12 gives 12;
@@ -258,7 +258,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             // This overwrites the first numbering; part.PosNumber still holds the
                             // number from before the sort.
                             beam.position = endPosNr;
-                            foreach (NcNode node in beam.L.NodeRefList)
+                            foreach (NcNode node in beam.partObj.NodeRefList)
                             {
                                 AECNcNodeElement nodeEntity = node.Tag as AECNcNodeElement;
                                 if (nodeEntity != null)

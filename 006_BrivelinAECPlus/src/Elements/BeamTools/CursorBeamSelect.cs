@@ -705,7 +705,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 							bool flag3 = targetBeam != null;
 							if (flag3)
 							{
-								beam = targetBeam.L;
+								beam = targetBeam.bough;
 							}
 						}
 						else
@@ -719,7 +719,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 							bool flag5 = transparentBeam != null;
 							if (flag5)
 							{
-								beam = transparentBeam.L;
+								beam = transparentBeam.bough;
 							}
 						}
 					}
@@ -1307,7 +1307,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 								bool flag6 = targetBeam != null;
 								if (flag6)
 								{
-									beam = targetBeam.L;
+									beam = targetBeam.bough;
 								}
 							}
 							else
@@ -1321,7 +1321,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 								bool flag8 = transparentBeam != null;
 								if (flag8)
 								{
-									beam = transparentBeam.L;
+									beam = transparentBeam.bough;
 									// Once a transparent beam is met, the margin is set to 0 and
 									// is never reset. Every object after it in the list is then
 									// drawn without the margin.
@@ -1829,7 +1829,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 			this.RemoveObjectsOfType(typeof(TransparentBeam));
 			foreach (TransparentBeam current in this.transparentBeams)
 			{
-				doc.ViewManInsert(current.L, false);
+				doc.ViewManInsert(current.bough, false);
 			}
 			this.transparentBeams.Clear();
 		}
@@ -1883,7 +1883,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 		public void AddTransparentBeam(CyCore.Document doc, TransparentBeam tBeam)
 		{
 			int index = this.theObjects.Add(tBeam);
-			doc.ViewManRemove(tBeam.L, false);
+			doc.ViewManRemove(tBeam.bough, false);
 			this.transparentBeams.Add(tBeam);
 		}
 
