@@ -217,7 +217,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
 				// The crease matrix gives the face plane: its origin and its mapped local Z axis
 				// form the point and normal onto which 2D outline points are projected vertically.
 				PlanePN mPlanePN = new PlanePN(mat34.Origin, mat34.MultNormalNotNormalize(new Vector3(0, 0, 1)));
-				Poly2 surPoly2 = RoofSurfaceListData.YL(roofSur);
+				Poly2 surPoly2 = RoofSurfaceListData.GetPoly2FromPoly3(roofSur);
 
 				PlanePN boundPlanePN = mPlanePN;
 				//边界平面法向，应该与此屋面板所对应的parent，或grandparent平面的法向保持一致
@@ -252,7 +252,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
 							}
 							if (roofSur.Holes != null) {
 								foreach (GarmeZoSurface item2 in roofSur.Holes) {
-									Poly2 holePoly2 = RoofSurfaceListData.YL(item2);
+									Poly2 holePoly2 = RoofSurfaceListData.GetPoly2FromPoly3(item2);
 									if (holePoly2 != null && holePoly2.Points.Count > 2) {
 										Poly2Ex holePoly2Ex = new Poly2Ex(holePoly2);
 										Poly2Ex clipPoly2Ex = new Poly2Ex(newPoly2List);
