@@ -15,6 +15,7 @@ using Infragistics.Win.Misc;
 using System.Data;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.AECPlus.Elements.Roof;
+using Brivelin.AECPlus.BatiRoof;
 using Brivelin.CyNcStruct.Lib3D;
 
 
@@ -431,11 +432,11 @@ namespace Brivelin.AECPlus
 			UpdateDialogDataResult updateResult;
 			if (updateDialogData)
 			{
-				updateResult = UpdateDialogDataResult.DataValid;
+				updateResult = UpdateDialogDataResult.DataValidated;
 			}
 			else
 			{
-				updateResult = UpdateDialogDataResult.ErrorInDialogData;
+				updateResult = UpdateDialogDataResult.DataInvalid;
 			}
 			updatingDialogData = false;
 			return updateResult;

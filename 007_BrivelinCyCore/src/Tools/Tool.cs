@@ -77,7 +77,12 @@ namespace Brivelin.CyCore.Tools
          Universal2D = 64,
          // Named by the 2D graphics plug-in's line selection tools (009).
          UndoOnStop = 128,
-         Target = 256
+         Target = 256,
+         // Named by 006's beam tools (another version's flags): kept on the tool, read by none.
+         duplicate = 512,
+         flag_locked = 1024,
+         pointTransfer = 2048,
+         FilterActive = 4096
       }
 
       public Tool(Document doc, BFoil foil, string undoText, Cursor cursor, ExclusiveMode exclusiveMode)

@@ -26,7 +26,6 @@ using Brivelin.AECPlus.NcStruct.Solids;
 using Brivelin.AECPlus.Elements.Common;
 using Brivelin.AECPlus.Tools;
 
-using A = Batiment.Core.Structor;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Materials;
@@ -135,7 +134,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 
 		public override Object GetUpdateData(TreeMutationReason reason)
 		{
-			if (reason == TreeMutationReason.ReplaceElement)
+			if (reason == TreeMutationReason.ExChanged)
 				return null;
 			return this;
 		}
@@ -210,10 +209,10 @@ namespace Brivelin.AECPlus.Elements.Beams
 			}
 			switch (eventArgs.EventArgs.Reason)
 			{
-				case DialogChangeReason.MaterialChange:
+				case DialogChangeReason.MaterialChanged:
 					UpdateMaterials();
 					break;
-				case DialogChangeReason.DefaultConstruction:
+				case DialogChangeReason.DefaultsLoading:
 					ConstructSolidGeometry();
 					visualizationObject = CreateVisualizationObject();
 					break;
@@ -309,10 +308,10 @@ namespace Brivelin.AECPlus.Elements.Beams
 			if (FlagSet.AnyFlagsSet(modification, Modifications.Rotate))
 				return true;
 			if (FlagSet.AnyFlagsSet(modification,
-				Modifications.Divide | Modifications.Outline | Modifications.UniformOutset | Modifications.VariableOutset))
+				Modifications.Split | Modifications.ObjectAltering | Modifications.UniformOutset | Modifications.VariableOutset))
 				return true;
 			if (FlagSet.AnyFlagsSet(modification,
-				Modifications.StretchX | Modifications.StretchY))
+				Modifications.ResizeX | Modifications.ResizeY))
 				return true;
 			return false;
 		}
@@ -395,7 +394,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 		{
 			try
 			{
-				NcPage page = new NcPage(Bough, eRefPageTyp.Auto, true);
+				NcPage page = new NcPage(Bough, eRefPageTyp.eNULL, true);
 				// The ray runs along the page at half its width and at plus or minus half its
 				// height, i.e. along the centre of the upper or lower face.
 				return page.GetRay(page.sizeY * 0.5, page.sizeZ * 0.5);
@@ -414,7 +413,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 		{
 			try
 			{
-				NcPage page = new NcPage(Bough, eRefPageTyp.Auto, true);
+				NcPage page = new NcPage(Bough, eRefPageTyp.eNULL, true);
 				return page.GetRay(page.sizeY * 0.5, -page.sizeZ * 0.5);
 			}
 			catch (Exception ex)
@@ -603,7 +602,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 
 		public override object GetRebuildElement(object sender, TreeMutationReason reason)
 		{
-			if (reason == TreeMutationReason.ReplaceElement)
+			if (reason == TreeMutationReason.ExChanged)
 			{
 				BaseBeamArea bea = Parent as BaseBeamArea;
 				if (bea != null)
@@ -823,7 +822,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 				{
 					return false;
 				}
-				NcPage page = new NcPage(Bough, eRefPageTyp.Front, true);
+				NcPage page = new NcPage(Bough, eRefPageTyp.eFront, true);
 				matrix = page.matrix;
 				boxSize = new Vector3(page.sizeX, page.sizeY, page.sizeZ);
 				return true;

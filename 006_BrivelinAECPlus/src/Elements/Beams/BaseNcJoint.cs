@@ -142,7 +142,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                             RefreshVisualizationMaterials();
                             return;
                         }
-                    case DialogChangeReason.OK:
+                    case DialogChangeReason.Ok:
                         {
                             break;
                         }
@@ -208,7 +208,7 @@ namespace Brivelin.AECPlus.Elements.Beams
         public override bool IsMutableBy(Modifications modification)
         {
             // Only modify operations are accepted; all other modifications are refused.
-            if (FlagSet.AnyFlagsSet(modification, Modifications.Modify) == true)
+            if (FlagSet.AnyFlagsSet(modification, Modifications.ObjectAltering) == true)
             {
                 return true;
             }
@@ -273,7 +273,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                                     poly,
                                     new LineProperties(),
                                     new FillProperties(),
-                                    V2DObjectBehaviorFlags.AllFlags);
+                                    V2DObjectBehaviorFlags.All);
                             }
                         }
                     }

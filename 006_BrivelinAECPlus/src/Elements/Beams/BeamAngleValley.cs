@@ -151,7 +151,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                     return s;
                 case TypeNameCase.Title:
                     return p;
-                case TypeNameCase.PropertyGrid:
+                case TypeNameCase.Standard:
                     return v;
             }
 
@@ -171,7 +171,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             BaseRoofShape roof = FindParent(typeof(BaseRoofShape)) as BaseRoofShape;
             if (roof != null)
             {
-                if (reason == TreeMutationReason.Construction)
+                if (reason == TreeMutationReason.Inserted)
                 {
                     base.InitDelegates(reason);
                     return;
@@ -217,7 +217,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 
         public override RayXYZ GetMeasurementLineOnTop()
         {
-            NcPage page = new NcPage(Bough, eRefPageTyp.Unknown);
+            NcPage page = new NcPage(Bough, eRefPageTyp.eNULL);
 
             // The first Solid or Wire client with a known page type gives the Y offset of the
             // measurement line.
@@ -229,7 +229,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                     continue;
                 }
 
-                if (node.RefPageTyp != eRefPageTyp.Unknown)
+                if (node.RefPageTyp != eRefPageTyp.eNULL)
                 {
                     nc = node;
                     break;
@@ -603,7 +603,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                     // relative to the axis.
                     NcNode bough = new NcTree().Root.CreateBeamNode(true,
                                                                     properties.Name, ray,
-                                                                    eAxisPosture.Y,
+                                                                    eAxisPosture.eYPos,
                                                                     properties.Width,
                                                                     properties.Height, 0, 0);
                     if (bough != null)
@@ -623,7 +623,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                         // their rafter thickness. This matches the underside of the rafters.
                         if (properties.BotGroove)
                         {
-                            NcPage page = new NcPage(bough, eRefPageTyp.Unknown);
+                            NcPage page = new NcPage(bough, eRefPageTyp.eNULL);
                             var src = page.matrix.MultPoint(new Vector3(0.2, 0,
                                                                        -0.5*page.sizeZ));
                             var deepPlane1 = plane1.Clone() as PlanePN;
@@ -701,7 +701,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 
                         if (DialogResult.OK == beam.ShowDialog(Brivelin.CyCore.Application.MDIParent))
                         {
-                            TreeUndoEntry entry = new TreeUndoEntry(doc, UndoManager.UndoType.Delete, undo);
+                            TreeUndoEntry entry = new TreeUndoEntry(doc, UndoManager.UndoType.Deleted, undo);
                             entry.AddUndoElement(root);
                             entry.CloseEntry();
                             bViewsDisabled = BatiUtils.GetDisableAllViewMans(doc);

@@ -93,15 +93,15 @@ namespace Brivelin.AECPlus.Elements.Beams
 			switch (nameCase)
 			{
 				case TypeNameCase.FirstCharCapital:
-				case TypeNameCase.NameCaseUndefined:
+				case TypeNameCase.Undefined:
 					return ResourceHelper.GetString("EAEC.BillOfMaterialName.Trimmer");
 
 				// Same resource text as the other cases, but fully lower case, for use in the
 				// middle of a sentence.
-				case TypeNameCase.FirstCharNormalNext:
+				case TypeNameCase.Standard:
 					return ResourceHelper.GetString("EAEC.BillOfMaterialName.Trimmer").ToLower();
 
-				case TypeNameCase.AllCharCapital:
+				case TypeNameCase.UpperCase:
 					return ResourceHelper.GetString("EAEC.BillOfMaterialName.Trimmer");
 
 				default:
@@ -119,7 +119,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 		{
 			// Applying changes to this element marks its geometry as manual on the owning window
 			// or chimney, so its timber replacement keeps the edit.
-			if (reason == TreeMutationReason.Applied)
+			if (reason == TreeMutationReason.Changed)
 			{
 				SetGeometricMutatedFlag( true );
 			}
@@ -150,7 +150,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 		{
 			// Only geometry modifications are accepted, so roof shape changes reach this beam; all
 			// other modifications are refused.
-			if( FlagSet.AnyFlagsSet( modification, Modifications.Geometry ) )
+			if( FlagSet.AnyFlagsSet( modification, Modifications.ObjectAltering ) )
 				return true;
 			return false;
 

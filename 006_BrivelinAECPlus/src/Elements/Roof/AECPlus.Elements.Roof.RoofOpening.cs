@@ -222,7 +222,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         {
             // Only edits to input vertex positions are accepted; every other modification is
             // refused.
-            if (FlagSet.AnyFlagsSet(modification, Modifications.InputVertexPositions))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.ObjectAltering))
             {
                 return true;
             }
@@ -265,11 +265,11 @@ namespace Brivelin.AECPlus.Elements.Roof
                 // looks up the roof starting from this element.
                 newPart.Parent = crease;
 
-                newPart.InitDelegates(TreeMutationReason.Creation);
-                crease.InitDelegates(TreeMutationReason.Creation);
+                newPart.InitDelegates(TreeMutationReason.Inserted);
+                crease.InitDelegates(TreeMutationReason.Inserted);
 
                 // The insertion is recorded with undo, so one undo step removes the opening.
-                crease.InsertBough(newPart, Document.UndoMode.WithUndo);
+                crease.InsertBough(newPart, Document.UndoMode.CreateItem);
                 return true;
             }
             catch (Exception e)

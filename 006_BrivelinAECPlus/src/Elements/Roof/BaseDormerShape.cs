@@ -79,8 +79,8 @@ namespace Brivelin.AECPlus.Elements.Roof
             {
                 if (this.objectDocument != null && this.objectDocument.DocUndoManager != null)
                 {
-                    string typeName = this.GetTypeName(TypeNameCase.NameFirstCapital);
-                    this.objectDocument.DocUndoManager.OpenEntry(UndoManager.UndoType.MultipleSelectionUndo, typeName);
+                    string typeName = this.GetTypeName(TypeNameCase.UpperFirstCase);
+                    this.objectDocument.DocUndoManager.OpenEntry(UndoManager.UndoType.UndoGroup, typeName);
                     bool rcode = this.objectDocument.DocUndoManager.AddElement(this.tempClondedRoof);
                 }
             }
@@ -229,7 +229,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         public override bool IsMutableBy(Modifications modification)
         {
             bool result;
-            if (FlagSet.AnyFlagsSet(modification, Modifications.MOVED))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.Move))
             {
                 result = true;
             }
@@ -370,7 +370,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 {
                     case TreeMutationReason.None:
                         break;
-                    case TreeMutationReason.InitChild:
+                    case TreeMutationReason.Inserted:
                         this.SetSectionCoordinates(base.FindParent(typeof(BaseRoofSection)) as BaseRoofSection);
                         base.Tree.SetGetUpdateDataDelegate = this;
                         base.Tree.SetUpdateDelegates = this;
@@ -800,7 +800,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             {
                 // View managers stay disabled during insertion. They are re-enabled in finally
                 // only if this call was the one that disabled them.
-                enableAllViewMans = this.Document.DisableAllViewMans(ViewManEnableToggleFlags.DisableAECKeyHandling);
+                enableAllViewMans = this.Document.DisableAllViewMans(ViewManEnableToggleFlags.None);
                 Section section = parentSection as Section;
                 if (section == null)
                 {
@@ -816,7 +816,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                     else
                     {
                         // The roof is recorded for undo before any change is made to it.
-                        TreeUndoEntry treeUndoEntry = new TreeUndoEntry(this.Document, UndoManager.UndoType.MultipleSelectionUndo, ResourceHelper.GetString(A.SL.L(194338)));
+                        TreeUndoEntry treeUndoEntry = new TreeUndoEntry(this.Document, UndoManager.UndoType.UndoGroup, ResourceHelper.GetString(A.SL.L(194338)));
                         treeUndoEntry.AddUndoElement(baseRoofShape);
                         treeUndoEntry.CloseEntry();
                         RoofStyleBaseProperties roofProps = baseRoofShape.RoofProps;

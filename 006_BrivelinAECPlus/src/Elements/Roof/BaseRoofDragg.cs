@@ -123,7 +123,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
       if (roofShape != null) {
         if (objectDocument != null && objectDocument.DocUndoManager != null) {
           string kind = ResourceHelper.GetString("EditPartialElement");
-          bool openEntry = objectDocument.DocUndoManager.OpenEntry(UndoManager.UndoType.ReplaceRoof, kind);
+          bool openEntry = objectDocument.DocUndoManager.OpenEntry(UndoManager.UndoType.Replace, kind);
           bool addedElement = objectDocument.DocUndoManager.AddElement(roofShape);
         }
       }
@@ -297,7 +297,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
       if ((viewMan != null) && (viewMan is ViewManTopView))
       {
         // the plan vieman requires the poly3 to be showen correctly
-        viewMan.InsertPoly3(this, mPoly, new LineProperties(), new FillProperties(), V2DObjectBehaviorFlags.WorldSystem|V2DObjectBehaviorFlags.Transform);
+        viewMan.InsertPoly3(this, mPoly, new LineProperties(), new FillProperties(), V2DObjectBehaviorFlags.WorldSystem|V2DObjectBehaviorFlags.Transformable);
       }
     }
 
@@ -371,7 +371,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
 
           if (roofDragg.ShowDialog(Application.MDIParent as System.Windows.Forms.IWin32Window) == PageDialogResult.OK)
           {
-            roofCrease.InitDelegates(TreeMutationReason.ToolModified);
+            roofCrease.InitDelegates(TreeMutationReason.Changed);
             roofCrease.InsertBough(roofDragg);
 
             return true;
@@ -668,7 +668,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
     /// </summary>
     public override bool IsMutableBy(Modifications modification)
     {
-      if (FlagSet.AnyFlagsSet((object)modification, (object)Modifications.ModifyObject))
+      if (FlagSet.AnyFlagsSet((object)modification, (object)Modifications.ObjectAltering))
         return true;
       return false;
     }

@@ -7,7 +7,6 @@ using System.Runtime.Serialization;
 using System.Windows.Forms;
 
 using Infragistics.Win;
-using Infragistics.Win.UltraWinListView;
 using Infragistics.Win.UltraWinEditors;
 
 using Brivelin.CyAEC;
@@ -219,7 +218,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 {
                     // Plain calculation updates are not routed through the roof. Returning false
                     // lets the caller fall back to the base delegates.
-                    if ( reason == TreeMutationReason.UpdateCalculation)
+                    if ( reason == TreeMutationReason.Changed)
                         return false;
 
                     theElement.Tree.SetUndoEntryDelegate            = theElement;
@@ -232,7 +231,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 }
             }
 
-            if ( reason == TreeMutationReason.UpdateCalculation)
+            if ( reason == TreeMutationReason.Changed)
                 return false;
 
             theElement.Tree.SetUndoEntryDelegate            = theElement;
@@ -386,7 +385,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         {
             base.TransformedTree();
 
-            AECElement theSendingElement        = Tree.GetRebuildElement( TreeMutationReason.TreeTransformed) as AECElement;
+            AECElement theSendingElement        = Tree.GetRebuildElement( TreeMutationReason.Transformed) as AECElement;
             if ( theSendingElement       != null)
             {
                 theSendingElement               = this.FindParent( theSendingElement) as AECElement;
@@ -1684,7 +1683,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
                                 if ( garmeZoSurface != null)
                                 {
-                                    viewMan.InsertPoly3Ex( this, new Poly3Ex( garmeZoSurface), new LineProperties(), new FillProperties(), V2DObjectBehaviorFlags.Mask);
+                                    viewMan.InsertPoly3Ex( this, new Poly3Ex( garmeZoSurface), new LineProperties(), new FillProperties(), V2DObjectBehaviorFlags.All);
                                     if ( garmeZoSurface.Holes != null)
                                     {
 	                                    foreach ( Poly3 polygon in garmeZoSurface.Holes)
@@ -1695,7 +1694,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 	                                        if ( sss != null)
 	                                        {
 	                                            if ( sss.IsFromDormer)
-	                                                viewMan.InsertPoly3Ex( this, new Poly3Ex( polygon), new LineProperties(), new FillProperties(), V2DObjectBehaviorFlags.Mask);
+	                                                viewMan.InsertPoly3Ex( this, new Poly3Ex( polygon), new LineProperties(), new FillProperties(), V2DObjectBehaviorFlags.All);
 	                                        }
 	                                    }
                                     }
@@ -1726,13 +1725,13 @@ namespace Brivelin.AECPlus.Elements.Roof
 		public override bool IsMutableBy( Modifications modification)
 		{
 			if ( FlagSet.AnyFlagsSet(  modification,
-									    Modifications.Rotation
+									    Modifications.Rotate
 									  )
 			   )
 				return true;
 			if ( FlagSet.AnyFlagsSet(  modification,
-									    Modifications.MirrorX
-									  | Modifications.MirrorY
+									    Modifications.MirrowX
+									  | Modifications.MirrowY
 									)
 			   )
 				return true;
@@ -1849,12 +1848,12 @@ namespace Brivelin.AECPlus.Elements.Roof
             if ( !sucess)
                 return;
                 
-            this.InitDelegates( TreeMutationReason.Transformation);
+            this.InitDelegates( TreeMutationReason.Transformed);
             bool overallBool                = this.RebuildSurfaces( true);
             this.ConstructSolidGeometryEx( true, false);
 
-            object updateData               = this.GetUpdateData( TreeMutationReason.Transformation);
-            this.UpdateTree( Document.UndoMode.UndoExecute, updateData, false, true, false);
+            object updateData               = this.GetUpdateData( TreeMutationReason.Transformed);
+            this.UpdateTree( Document.UndoMode.CreateItem, updateData, false, true, false);
             
         }
 
@@ -1954,13 +1953,13 @@ namespace Brivelin.AECPlus.Elements.Roof
 
 
             
-            this.InitDelegates( TreeMutationReason.Transformation);
+            this.InitDelegates( TreeMutationReason.Transformed);
             bool overallBool                = this.RebuildSurfaces( true);
             this.ConstructSolidGeometryEx( true, false);
 
-            object updateData               = this.GetUpdateData( TreeMutationReason.Transformation);
+            object updateData               = this.GetUpdateData( TreeMutationReason.Transformed);
 
-            this.UpdateTree( Document.UndoMode.UndoExecute, updateData, false, true, false);            
+            this.UpdateTree( Document.UndoMode.CreateItem, updateData, false, true, false);            
     
         }
     
@@ -1994,7 +1993,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             bool wasCooling         = BatiUtils.GetDisableAllViewMans( doc);
             try
             {
-                            bool undoBool                = base.Document.DocUndoManager.AddOneEntry( UndoManager.UndoType.RemoveInsertTree, this, undoText);
+                            bool undoBool                = base.Document.DocUndoManager.AddOneEntry( UndoManager.UndoType.Replace, this, undoText);
 
                 this.RemoveTreeFromDocument( TreeArgs.defaultTreeArgs);
                 int windowIndex                 = this.AddChildElement( window as IAECElement, false);
@@ -2092,7 +2091,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                         {
                             // Views and clipping are turned off around the replace. Clipping is
                             // switched back on before ChangeElement runs.
-                            bool disableBool            = this.Document.DisableAllViewMans( ViewManEnableToggleFlags.UIOnly | ViewManEnableToggleFlags.EnableClipping);
+                            bool disableBool            = this.Document.DisableAllViewMans( ViewManEnableToggleFlags.None | ViewManEnableToggleFlags.None);
 
                             if ( eventArgs.Data is BaseRoofShape)
                             {
@@ -3396,7 +3395,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 {
                     MessageBox.Show( ResourceHelper.GetString( "IDS_ConvertInStatus_Info"), null, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information);
 
-                    bool disableBool            = doc.DisableAllViewMans( ViewManEnableToggleFlags.UIOnly);
+                    bool disableBool            = doc.DisableAllViewMans( ViewManEnableToggleFlags.None);
 
                     foreach ( BaseObject baseObject in elements)
                     {
@@ -3454,7 +3453,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             bool cooling        = false;
             try
             {
-                cooling         = eventArgs.Document.DisableAllViewMans( ViewManEnableToggleFlags.UIOnly);
+                cooling         = eventArgs.Document.DisableAllViewMans( ViewManEnableToggleFlags.None);
 
                 if ( BaseRoofShape.roofsToConvert != null)
                 {
@@ -3490,7 +3489,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             bool cooling        = false;
             try
             {
-                cooling         = eventArgs.Document.DisableAllViewMans( ViewManEnableToggleFlags.UIOnly);
+                cooling         = eventArgs.Document.DisableAllViewMans( ViewManEnableToggleFlags.None);
 
                 eventArgs.Document.Remove( this);
             }
