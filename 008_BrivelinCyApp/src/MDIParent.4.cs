@@ -9,33 +9,18 @@ using Brivelin.CyCore.Serialization;
 using Brivelin.PrilaZo;
 using Brivelin.CyDocMan;
 using Brivelin.CyDocMan.Forms;
-using Brivelin.CyGUI.Forms.Information;
-using Brivelin.CyGUI.Forms.Input;
-using Brivelin.CyCore.CoordSpace;
 using Brivelin.PrilaZo.IO;
 using Brivelin.CyCore.Export;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCatalog;
-using Brivelin.MeltaBex.TQCatalog;
 using Brivelin.DalraVel;
 using Brivelin.CyCore.Graphics3D;
 using Brivelin.CyGUI;
 using Brivelin.CyCore.Views;
-using Brivelin.CyCore.Geometry.Base;
-using Brivelin.PrilaZo.Maths;
-using Brivelin.CyCore.Constraints;
 using Brivelin.CyAEC;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Forms.MDIChild;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Geometry.Curve;
-using Brivelin.CyCore.Toolkits.GeoMath;
 using Brivelin.MeltaBex;
-using Brivelin.Options.Base;
-using Brivelin.OptionPages;
-using Brivelin.CyGUI.PropertyEditors;
-using Brivelin.CyCore.Contour;
-using Brivelin.CyCore.TBS;
 using Brivelin.CyCore.PlugIn;
 using Application = Brivelin.CyCore.Application;
 
@@ -98,9 +83,9 @@ namespace Brivelin.CyApp
 				// doing anything.
 				switch( toolBar )
 				{
-					case ApplicationToolbars.Main: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8094)]; break; //Main Toolbar
+					case ApplicationToolbars.Standard: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8094)]; break; //Main Toolbar
 					case ApplicationToolbars.GraphicToolList: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8111)]; break; //Graphic Toolbar
-					case ApplicationToolbars.Draw3DList: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8124)]; break; //3D Toolbar
+					case ApplicationToolbars.View3D: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8124)]; break; //3D Toolbar
 				}
 				if( actToolbar == null || string.IsNullOrEmpty(key) )
 				{
@@ -149,7 +134,7 @@ namespace Brivelin.CyApp
 			catch(Exception ex)
 			{
 				// trace and continue
-				Logging.Log(this, Str.Res(8213), ex, LoggingType.CERRA);
+				Logging.Log(this, Str.Res(8213), ex, LoggingType.Error);
 				return;
 			}
 			finally
@@ -190,9 +175,9 @@ namespace Brivelin.CyApp
 				// is silently ignored.
 				switch( toolBar )
 				{
-					case ApplicationToolbars.Main: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8094)]; break; //Main Toolbar
+					case ApplicationToolbars.Standard: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8094)]; break; //Main Toolbar
 					case ApplicationToolbars.GraphicToolList: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8111)]; break; //Graphic Toolbar
-					case ApplicationToolbars.Draw3DList: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8124)]; break; //3D Toolbar
+					case ApplicationToolbars.View3D: actToolbar = this.MainToolbarsManager.Toolbars[Str.Res(8124)]; break; //3D Toolbar
 				}
 				if( actToolbar == null )
 				{
@@ -218,7 +203,7 @@ namespace Brivelin.CyApp
 			catch(Exception ex)
 			{
 				// trace and continue
-				Logging.Log(this, Str.Res(8248), ex, LoggingType.CERRA);
+				Logging.Log(this, Str.Res(8248), ex, LoggingType.Error);
 				return;
 			}
 			finally
@@ -376,7 +361,7 @@ namespace Brivelin.CyApp
 				{
 					// A null result from ToolbarCreateNormalMenutool skips that entry, and the
 					// remaining entries are still added.
-					ToolBase entry = this.ToolbarCreateNormalMenutool( menuEntry, entryImages, menuContainer.ToolList );
+					ToolBase entry = this._GetNewTool( menuEntry, entryImages, menuContainer.ToolList );
 					if (entry != null)
 					{
 						popup.Tools.AddTool(entry.Key);
@@ -504,7 +489,7 @@ namespace Brivelin.CyApp
 			catch( Exception ex )
 			{
 				// trace and continue
-				Logging.Log(this, Str.Res(8486), ex.Message, LoggingType.CERRA);
+				Logging.Log(this, Str.Res(8486), ex.Message, LoggingType.Error);
 			}
 		}
 
@@ -541,7 +526,7 @@ namespace Brivelin.CyApp
 			{
 				child = new View2D(this, document, viewman2d);
 				
-				BasePropertiesCollList collList2d = new BasePropertiesCollList(null, (int)TBaseObjectType.eVIEW2D);
+				BasePropertiesCollList collList2d = new BasePropertiesCollList(null, 1);
 				
 				// Section views are flagged both in the constructor argument and, further down,
 				// through SectionView.
@@ -550,9 +535,9 @@ namespace Brivelin.CyApp
 				properties2d.Scale = viewman2d.Scale;
 				// Each representation flag is tested with a mask, so a view manager with Exact and
 				// Contour set enables both options independently.
-				properties2d.Exact3DObjects = (viewman2d.RepresentationFlags & RepresentationFlags.RepresentationExact) == RepresentationFlags.RepresentationExact;
-				properties2d.Contour3DObjects = (viewman2d.RepresentationFlags & RepresentationFlags.RepresentationContour) == RepresentationFlags.RepresentationContour;
-				properties2d.SectionHiddenLine = (viewman2d.RepresentationFlags & RepresentationFlags.RepresentationSectionoutline) == RepresentationFlags.RepresentationSectionoutline;
+				properties2d.Exact3DObjects = (viewman2d.RepresentationFlags & ViewMan2D.Representation2D.MeshObjectsExact) == ViewMan2D.Representation2D.MeshObjectsExact;
+				properties2d.Contour3DObjects = (viewman2d.RepresentationFlags & ViewMan2D.Representation2D.MeshObjectsContour) == ViewMan2D.Representation2D.MeshObjectsContour;
+				properties2d.SectionHiddenLine = (viewman2d.RepresentationFlags & ViewMan2D.Representation2D.HiddenLineSection) == ViewMan2D.Representation2D.HiddenLineSection;
 
 				ViewManSection viewmansection = viewman2d as ViewManSection;
 				if (viewmansection != null)
@@ -579,7 +564,7 @@ namespace Brivelin.CyApp
 					child = new View3D(this, document, viewMan as ViewMan3D);
 				}
 				
-				BasePropertiesCollList collList3d = new BasePropertiesCollList(null, (int)TBaseObjectType.eVIEW3D);
+				BasePropertiesCollList collList3d = new BasePropertiesCollList(null, 1);
 				
 				View3DProperties properties3d = new View3DProperties();
 				properties3d.ObjectName = child.GetViewTitle();
@@ -726,7 +711,7 @@ namespace Brivelin.CyApp
 				BFoil actFoil = document.FindBaseObjectByGuid(activeFoilGuid) as BFoil;
 				if (actFoil == null)
 				{
-					foreach (BBaseObject obj in document.DocumentGroup.BaseObjectList)
+					foreach (BaseObject obj in document.DocumentGroup.BaseObjectList)
 					{
 						BFoil foil = obj as BFoil;
 						if (foil != null)
@@ -951,34 +936,34 @@ namespace Brivelin.CyApp
 
 			// Loaders and writers are appended to the registry for each file type, so each call to
 			// this method registers them again.
-			IORegister documentRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.CDD_FTYPE_CADD];
+			IORegister documentRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.Document];
 			// to load ...
 			int ix_x_loaders = documentRegister.Loaders.Add(new Brivelin.CyCore.Serialization.DocumentLoader());
 			// ... and to save cadd docs
 			int ix_x_writers = documentRegister.Writers.Add(new Brivelin.CyCore.Serialization.DocumentWriter());
 
 			// Load Symbols
-			IORegister symbolRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.CDD_FTYPE_CDS];
+			IORegister symbolRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.Symbol];
 			symbolRegister.Loaders.Add(new SymbolLoader());
 
 			// Export data report
-			IORegister dataReportRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.CDD_FTYPE_REPORT];
+			IORegister dataReportRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.Report];
 			ReportWriter dataReport = new ReportWriter(new ReportData());
 			int ix_x_writers_report = dataReportRegister.Writers.Add(dataReport);
 			
 			// Report template
-			IORegister reportTemplateRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.CDD_FTYPE_CDT];
+			IORegister reportTemplateRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.ReportTemplate];
 			reportTemplateRegister.Loaders.Add(new ReportTemplateLoader());
 			
-			IORegister stlRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.CDD_FTYPE_STL];
+			IORegister stlRegister = Brivelin.PrilaZo.IO.IOManager.IORegistry[CyFileType.Mesh];
 
 			// init AECManager
 			AECManager.Initialize();
 
 			// The handlers are attached with +=, so calling this method twice would run each
 			// document event handler twice.
-			Application.DocManager.DocumentLoaded +=new DocumentEventHandler(MDIParent_DocumentLoaded);
-			Application.DocManager.DocumentWritten +=new DocumentEventHandler(MDIParent_DocumentWritten);
+			Application.DocManager.DocumentLoaded +=new DocumentEventHandler(SetActiveDocument);
+			Application.DocManager.DocumentWritten +=new DocumentEventHandler(OnDeleteDocument);
 		}
 #endregion
 		//----------------------------------------------------

@@ -1,19 +1,14 @@
 using System;
 using System.Windows.Forms;
-using Brivelin.CyApp.Proxy;
 using Brivelin.PrilaZo;
-using Brivelin.PrilaZo.Security;
 using Brivelin.PrilaZo.Serialization;
 using Brivelin.PrilaZo.Win32;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinToolbars;
-using Brivelin.PrilaZo.WebService;
 using Brivelin.PrilaZo.Configuration;
 
 using Brivelin.MeltaBex;
 using System.Drawing;
-using Brivelin.MeltaBex.CyPresentation;
-using Brivelin.Widget;
 using System.Collections.Generic;
 using Brivelin.CyCore.PlugIn;
 using Brivelin.CyCore;
@@ -22,7 +17,6 @@ using System.Text;
 using System.Threading;
 using System.Diagnostics;
 using System.Runtime.InteropServices;
-using Brivelin.CyCore.Business.DataSet.Serialization;
 using A;
 
 
@@ -79,10 +73,10 @@ namespace Brivelin.CyApp
                 {
                     this.m_popupMenuTool.SharedProps.AppearancesSmall.Appearance.Image = _tool.SharedProps.AppearancesSmall.Appearance.Image;
                     this.m_popupMenuTool.SharedProps.Caption = _tool.SharedProps.Caption;
-                    ToolsDataList _handlers = null;
+                    List<KeyValuePair<ToolBase, ToolsData>> _handlers = null;
                     // Lookups compare tool keys, not references, so a tool instance other than the
                     // one stored as the dictionary key still matches.
-                    foreach (KeyValuePair<ToolBase, ToolsDataList> _pair in this._toolsHandlers)
+                    foreach (KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>> _pair in this._toolsHandlers)
                     {
                         if (_pair.Key.Key == _tool.Key)
                         {
@@ -120,8 +114,8 @@ namespace Brivelin.CyApp
                 }
             }
             if (_checkedTool == null) return true;
-            ToolsDataList _checkedHandlers = null;
-            foreach (KeyValuePair<ToolBase, ToolsDataList> _pair in this._toolsHandlers)
+            List<KeyValuePair<ToolBase, ToolsData>> _checkedHandlers = null;
+            foreach (KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>> _pair in this._toolsHandlers)
             {
                 if (_pair.Key.Key == _checkedTool.Key)
                 {

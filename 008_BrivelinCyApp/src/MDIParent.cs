@@ -26,14 +26,10 @@ using Brivelin.MeltaBex.Files;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCatalog;
-using Brivelin.CyCore.Forms;
 using Brivelin.CyCore.Printing;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Graphics3D;
 using Brivelin.CyDocMan.Forms;
-using Brivelin.CyMath3D;
-using Brivelin.MeltaBex.Graphics3D;
-using Brivelin.MeltaBex.DataWriter;
 using Brivelin.CyAEC;
 using Application = System.Windows.Forms.Application;
 using Core = Brivelin.CyCore;
@@ -149,7 +145,7 @@ namespace Brivelin.CyApp
 			InitializeComponent();
 			SetComponent();
 			RegisterApplicationComponents();
-			mPersistProps = new CyPersistFormProps(this, CyPersistFormProps.PersistType.Position, null, SystemInformation.VirtualScreen, true, "caadOne");
+			mPersistProps = new CyPersistFormProps(this, CyPersistFormProps.PersistType.PositionOnly, null, SystemInformation.VirtualScreen, true, "caadOne");
 
 			mOpenedViewLists = new ArrayList();
 			mOpenedDocumentLists = new ArrayList();
@@ -564,7 +560,7 @@ namespace Brivelin.CyApp
 											IFileTypeCategory argumentCat = FileTypeCategory.Unspecified;
 											switch (cygInfo.ObjectType)
 											{
-												case CygObjectType.BMesh:
+												case CygObjectType.Mesh:
 													argumentCat =
 														IOManager.IOCategories[AECCategoryType.Schrauben];
 													break;

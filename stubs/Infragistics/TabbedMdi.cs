@@ -9,12 +9,12 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 {
     public enum ViewStyle { Default, Standard, Office2003, Office2007, VisualStudio2005, VisualStudio2008 }
 
-    public class TabGroupSettings { public TabCloseButtonLocation CloseButtonLocation { get; set; } }
-    public class TabSettings { public TabCloseButtonAlignment CloseButtonAlignment { get; set; } }
+    public partial class TabGroupSettings { public TabCloseButtonLocation CloseButtonLocation { get; set; } }
+    public partial class TabSettings { public TabCloseButtonAlignment CloseButtonAlignment { get; set; } }
 
     /// <summary>Shows each MDI child of the parent as a tab above the client area; picking a tab activates its child,
     /// which fills the client area.</summary>
-    public class UltraTabbedMdiManager : Component, ISupportInitialize
+    public partial class UltraTabbedMdiManager : Component, ISupportInitialize
     {
         private Form parent;
         private TabControl strip;
@@ -74,7 +74,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 namespace Infragistics.Win.UltraWinToolTip
 {
     /// <summary>Tool tips for the controls of one container, shown with a Windows Forms tool tip.</summary>
-    public class UltraToolTipManager : Component
+    public partial class UltraToolTipManager : Component
     {
         private readonly ToolTip tip = new ToolTip();
         public UltraToolTipManager() { }
@@ -108,5 +108,8 @@ namespace Infragistics.Win.UltraWinToolTip
         public string ToolTipTitle { get { return tip.ToolTipTitle; } set { tip.ToolTipTitle = value ?? string.Empty; } }
         public string ToolTipText { get { return text; } set { text = value ?? string.Empty; tip.SetToolTip(control, text); } }
         public string ToolTipTextFormatted { get { return text; } set { ToolTipText = value; } }
+        public ToolTipImage ToolTipImage { get; set; }
+        public Appearance Appearance { get; } = new Appearance();
+        public DefaultableBoolean Enabled { get; set; }
     }
 }

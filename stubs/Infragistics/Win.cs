@@ -8,15 +8,15 @@ using System.Windows.Forms;
 namespace Infragistics.Win
 {
     public enum DefaultableBoolean { Default, True, False }
-    public enum UIElementBorderStyle { Default, None, Solid, Inset, InsetSoft, Raised, RaisedSoft, Rounded1, Rounded4, RoundedSolid, Dotted, Dashed, TwoColor }
+    public enum UIElementBorderStyle { Default, None, Solid, Inset, InsetSoft, Raised, RaisedSoft, Rounded1, Rounded4, RoundedSolid, Dotted, Dashed, TwoColor, Rounded4Thick }
     public enum ScaleImage { Never, OnlyWhenNeeded, Always }
     public enum ToolTipDisplayStyle { Default, Standard, BalloonTip, Office2007 }
-    public enum ToolTipImage { Default, None, Info, Warning, Error }
+    public enum ToolTipImage { Default, None, Info, Warning, Error, Custom }
     public enum HAlign { Default, Left, Center, Right }
     public enum VAlign { Default, Top, Middle, Bottom }
 
     /// <summary>Look of an element: colours and image. The image may be an Image, or a key/index into an image list.</summary>
-    public class Appearance
+    public partial class Appearance
     {
         public Appearance() { }
         public Appearance(string key) { Key = key; }
