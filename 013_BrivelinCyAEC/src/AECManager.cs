@@ -159,6 +159,22 @@ namespace Brivelin.CyAEC
 
         internal static BaseObjectCollList collectedObjects = new BaseObjectCollList();
 
+        // category and option names of the AEC tables (stand-in: the names are in no file, so each holds its own name)
+        public const string RoomClassCategory = "RoomClassCategory";
+        public const string SpaceInZoneGroupCategory = "SpaceInZoneGroupCategory";
+        public const string GroupSystemInternalCategory = "GroupSystemInternalCategory";
+        public const string GroupSystemCommonCategory = "GroupSystemCommonCategory";
+        public const string GroupSystemUserCategory = "GroupSystemUserCategory";
+        public const string ExtensionCategory = "ExtensionCategory";
+        public const string InstallationCategory = "InstallationCategory";
+        public const string DomesticCategory = "DomesticCategory";
+        public const string SupplyCategory = "SupplyCategory";
+        public const string DisposalCategory = "DisposalCategory";
+        public const string LoadBearingCategory = "LoadBearingCategory";
+        public const string ClassOption = "ClassOption";
+        public const string NameOption = "NameOption";
+        public const string DescriptionOption = "DescriptionOption";
+
         public static readonly int wallDrawingPriority = 9;
         public static readonly int ceilingDrawingPriority = 11;
         public static readonly int floorDrawingPriority = 9;

@@ -583,7 +583,7 @@ namespace Brivelin.CyAEC.Collections
     }
     IEnumerator IEnumerable.GetEnumerator()
     {
-      return ((IAECMaterialCollection)this).GetEnumerator();
+      return (IEnumerator)((IAECMaterialCollection)this).GetEnumerator();
     }
 
     public int IndexOf(IAECMaterial value)

@@ -283,7 +283,7 @@ namespace Brivelin.CyAEC.Collections
         }
         System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator()
         {
-            return GetEnumerator();
+            return (IEnumerator)GetEnumerator();
         }
         public int IndexOf(BaseTerrainElement value)
         {

@@ -250,7 +250,7 @@ namespace Brivelin.CyAEC.Collections {
 			return new Enumerator(_data);
 		}
 		IEnumerator IEnumerable.GetEnumerator() {
-			return GetEnumerator();
+			return (IEnumerator)GetEnumerator();
 		}
 
 		/// <inheritdoc cref="IBaseTerrainShaperCollection"/>

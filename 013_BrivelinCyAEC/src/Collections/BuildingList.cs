@@ -702,7 +702,7 @@ namespace Brivelin.CyAEC.Collections
 
 		System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator()
 		{
-			return GetEnumerator();
+			return (IEnumerator)GetEnumerator();
 		}
 
 		/// <summary>

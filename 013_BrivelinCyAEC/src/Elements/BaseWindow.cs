@@ -21,6 +21,7 @@ using Brivelin.CyAEC.Model;
 using Brivelin.CyAEC.Elements.Energy.Enev;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Elements.Openings;
+using Application = Brivelin.CyCore.Application;
 
 namespace Brivelin.CyAEC.Elements
 {

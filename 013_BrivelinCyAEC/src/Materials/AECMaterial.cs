@@ -17,6 +17,7 @@ using Brivelin.PrilaZo.Globalization;
 using Brivelin.CyCore;
 using Brivelin.CyAEC.Collections;
 using YL = A;
+using DictionaryEntry = System.Collections.DictionaryEntry;
 
 namespace Brivelin.CyAEC.Materials
 {

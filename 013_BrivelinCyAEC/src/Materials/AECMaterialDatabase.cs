@@ -80,7 +80,7 @@ namespace Brivelin.CyAEC.Materials
             }
             catch (Exception ex)
             {
-                Logging.Log(this, Txt._Failureread_DatabaseInResourceStream, ex);
+                Logging.Log(this, Txt._Failureread_DatabaseInResourceStream, ex, LoggingType.Error);
             }
             // When the defaults cannot be read, the previous table is kept instead of being
             // cleared.
@@ -141,7 +141,7 @@ namespace Brivelin.CyAEC.Materials
             }
             catch (Exception ex)
             {
-                Logging.Log(this, Txt._FailOpeningBuiltInMaterialDB, ex);
+                Logging.Log(this, Txt._FailOpeningBuiltInMaterialDB, ex, LoggingType.Error);
             }
             #endregion
 
@@ -198,7 +198,7 @@ namespace Brivelin.CyAEC.Materials
 
             catch (Exception ex)
             {
-                Logging.Log(this, Txt._FailOpeningUserMaterialDB, ex);
+                Logging.Log(this, Txt._FailOpeningUserMaterialDB, ex, LoggingType.Error);
             }
             #endregion
                         
@@ -295,7 +295,7 @@ namespace Brivelin.CyAEC.Materials
             }
             catch(Exception ex)
             {
-                Logging.Log(this, Txt._OpenMaterialDatabasePersistenceFailure, ex);
+                Logging.Log(this, Txt._OpenMaterialDatabasePersistenceFailure, ex, LoggingType.Error);
             }
 
             if (configDB == null || userDB == null)

@@ -9,6 +9,7 @@ using Brivelin.PrilaZo.Serialization;
 
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
+using Util = Brivelin.CyMath.Util;
 
 namespace Brivelin.CyAEC.Elements.OpeningConstruction
 {

@@ -21,6 +21,7 @@ using Brivelin.CyAEC.Elements;
 
 
 using static Brivelin.CyAEC.Model.BTerrain;
+using Util = Brivelin.PrilaZo.Serialization.Util;
 
 namespace Brivelin.CyAEC.Elements.Terrain
 {

@@ -12,6 +12,7 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo.Serialization;
 using Brivelin.Preview;
+using Util = Brivelin.PrilaZo.Serialization.Util;
 
 
 namespace Brivelin.CyAEC.Elements.Terrain

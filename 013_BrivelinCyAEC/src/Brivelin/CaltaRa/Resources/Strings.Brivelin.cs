@@ -2908,5 +2908,59 @@ namespace Brivelin.CyAEC.Resources {
                 return ResourceManager.GetString("WallFaceRight", resourceCulture);
             }
         }
+        
+        public static string strCheckMaterialsFinished {
+            get {
+                return ResourceManager.GetString("strCheckMaterialsFinished", resourceCulture);
+            }
+        }
+        
+        public static string strCheckMaterialsMaterialGood {
+            get {
+                return ResourceManager.GetString("strCheckMaterialsMaterialGood", resourceCulture);
+            }
+        }
+        
+        public static string strCheckMaterialsMaterialInValid {
+            get {
+                return ResourceManager.GetString("strCheckMaterialsMaterialInValid", resourceCulture);
+            }
+        }
+        
+        public static string strCheckMaterialsResult {
+            get {
+                return ResourceManager.GetString("strCheckMaterialsResult", resourceCulture);
+            }
+        }
+        
+        public static string strClearMaterialList {
+            get {
+                return ResourceManager.GetString("strClearMaterialList", resourceCulture);
+            }
+        }
+        
+        public static string strClearMaterialListQuestion {
+            get {
+                return ResourceManager.GetString("strClearMaterialListQuestion", resourceCulture);
+            }
+        }
+        
+        public static string strMaterialInvalid {
+            get {
+                return ResourceManager.GetString("strMaterialInvalid", resourceCulture);
+            }
+        }
+        
+        public static string strShowMaterialManager {
+            get {
+                return ResourceManager.GetString("strShowMaterialManager", resourceCulture);
+            }
+        }
+        
+        public static string strUsedMaterialSeparator {
+            get {
+                return ResourceManager.GetString("strUsedMaterialSeparator", resourceCulture);
+            }
+        }
     }
 }
