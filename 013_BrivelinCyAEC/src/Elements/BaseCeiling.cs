@@ -116,7 +116,7 @@ namespace Brivelin.CyAEC.Elements
         /// Constructor.
         /// </summary>
         public BaseCeiling(Poly2 poly, IList propsList)
-            : base(null)
+            : base((Brivelin.CyCore.Document)null)
         {
             // Insert given properties
             Type type = typeof(BaseCeiling);

@@ -23,7 +23,7 @@ namespace Brivelin.CyAEC.Elements
 
 		public BaseCutOut(Document doc, AECElement insertionParent, Transform3D transformation, Vector3 referenceNormal,
 			IList propsList, bool previewObject) :
-			base(doc, null, transformation, referenceNormal)
+			base(doc, (BaseOpeningElementContour)null, transformation, referenceNormal)
 		{
 			Type baseObjectType = typeof(BaseCutOut);
 

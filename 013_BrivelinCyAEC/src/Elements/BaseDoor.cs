@@ -47,7 +47,7 @@ namespace Brivelin.CyAEC.Elements
 		#region Construction / Destruction 
 
 		public BaseDoor( Document doc, AECElement insertionParent, Transform3D transformation, Vector3 referenceNormal, IList propsList, bool previewObject )
-			: base( doc, null, transformation, referenceNormal )
+			: base(doc, (BaseOpeningElementContour)null, transformation, referenceNormal )
 		{
 
 			#region Create object props

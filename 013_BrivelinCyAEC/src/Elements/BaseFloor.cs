@@ -117,7 +117,7 @@ namespace Brivelin.CyAEC.Elements
 		/// <summary>
         /// Floor Type Create Default Constructor
         /// </summary>
-	    public BaseFloor(IList propsList):base(null)
+	    public BaseFloor(IList propsList): base((Brivelin.CyCore.Document)null)
 	    {
             Type objType = typeof(BaseFloor);
 

@@ -63,7 +63,7 @@ namespace Brivelin.CyAEC.Elements
     /// Called when construct from catalog.
     /// </summary>
     internal BaseSupport(BaseSupportProperties L)
-      : base(null)
+      : base((Brivelin.CyCore.Document)null)
     {
       int pos = this.objectProps.Add(L);
       L.Materials.InstantiateVisuMaterials(true);

@@ -50,7 +50,7 @@ namespace Brivelin.CyAEC.Elements{ using A = Brivelin.CyAEC;
                                     CM.Vector3 referenceNormal,
                                     IList propsList,
                                     Boolean previewObject):
-         base(doc, null, transformation, referenceNormal)
+         base(doc, (BaseOpeningElementContour)null, transformation, referenceNormal)
       {
          // Only property sets whose BaseObjectType is exactly this class and whose subtype is 0
          // are taken from the dialog list; everything else in propsList is ignored.

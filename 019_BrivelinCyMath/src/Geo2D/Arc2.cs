@@ -45,6 +45,14 @@ namespace Brivelin.CyMath.Geo2D
                 this.sweepAngle += Util.TwoPI;
         }
 
+        /// <summary>
+        /// The centre of the arc's ellipse (the point itself: moving it moves the arc).
+        /// </summary>
+        public Vector2 Center
+        {
+            get { return ellipse.Center; }
+        }
+
         public double StartAngle
         {
             get { return startAngle; }

@@ -102,7 +102,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
                     materials.Add(AECManager.MaterialDatabase.CreateMaterial(AECManager.MaterialDatabase.
                                                                              GetDefaultMaterialName
                                                                              ("aec_fares"),
-                                                                             false));
+                                                                             false, true));
                 else
                     materials.Add(material);
 
@@ -110,7 +110,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
                 if (material == null)
                     materials.Add(AECManager.MaterialDatabase.CreateMaterial(AECManager.MaterialDatabase.GetDefaultMaterialName
                                                                    ("aec_fare_raak"),
-                                                               false));
+                                                               false, true));
                 else
                     materials.Add(material);
 
@@ -244,12 +244,12 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
             AECMaterial material = AECManager.MaterialDatabase.CreateMaterial(AECManager.MaterialDatabase.
                                                                              GetDefaultMaterialName
                                                                              ("aec_fares"),
-                                                                             false);
+                                                                             false, true);
             materials.Add(material);
 
             material = AECManager.MaterialDatabase.CreateMaterial(AECManager.MaterialDatabase.GetDefaultMaterialName
                                                                ("aec_fare_raak"),
-                                                           false);
+                                                           false, true);
             int index = materials.Add(material);
         }
                

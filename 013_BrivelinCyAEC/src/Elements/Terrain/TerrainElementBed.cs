@@ -55,7 +55,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		/// Takes the properties object itself without cloning; the dialog preview uses this so the
 		/// preview follows the live dialog data.
 		/// </summary>
-		internal TerrainElementBed(TerrainElementBedProperties L) :base (null) 
+		internal TerrainElementBed(TerrainElementBedProperties L) : base((Brivelin.CyCore.Document)null) 
 		{
 			int index = objectProps.Add(L);
 			// The preview path instantiates visualization materials with true, while the path

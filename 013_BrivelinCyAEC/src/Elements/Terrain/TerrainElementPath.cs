@@ -46,7 +46,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			ConstructSolidGeometry();
 		}		
 		
-		internal TerrainElementPath(TerrainElementPathProperties L) :base (null) 
+		internal TerrainElementPath(TerrainElementPathProperties L) : base((Brivelin.CyCore.Document)null) 
 		{
 			int index = objectProps.Add(L);
 			// Passes false, unlike the bed's matching constructor which passes true.

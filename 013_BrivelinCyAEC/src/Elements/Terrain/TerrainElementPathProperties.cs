@@ -217,7 +217,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 				// extract material.
 				AECMaterial defaultMat = AECManager.UserMaterials[ this.UniqueTypeDescription, 0, 0 ];
 				if( defaultMat == null )
-					defaultMat = AECManager.MaterialDatabase.CreateMaterial( AECManager.MaterialDatabase.GetDefaultMaterialName( "STR_AEC_MATERIAL_FOR_TERRAINPATH" ), false );
+					defaultMat = AECManager.MaterialDatabase.CreateMaterial( AECManager.MaterialDatabase.GetDefaultMaterialName( "STR_AEC_MATERIAL_FOR_TERRAINPATH" ), false , true);
 				if( defaultMat != null )
 				{
 					materials.Add(defaultMat);
@@ -480,7 +480,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 				materials.Clear();
 			}
 
-            AECMaterial defaultMat = AECManager.MaterialDatabase.CreateMaterial(AECManager.MaterialDatabase.GetDefaultMaterialName("STR_AEC_MATERIAL_FOR_TERRAINPATH"), false);
+            AECMaterial defaultMat = AECManager.MaterialDatabase.CreateMaterial(AECManager.MaterialDatabase.GetDefaultMaterialName("STR_AEC_MATERIAL_FOR_TERRAINPATH"), false, true);
             if (defaultMat != null)
             {
                 materials.Add(defaultMat);

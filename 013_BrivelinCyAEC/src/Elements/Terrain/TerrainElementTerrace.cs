@@ -43,7 +43,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		/// The element takes the given properties object itself, not a copy; this is how the
 		/// settings dialog builds its preview. Later changes to those properties show up here.
 		/// </summary>
-		internal TerrainElementTerrace(TerrainElementTerraceProperties properties) : base(null)
+		internal TerrainElementTerrace(TerrainElementTerraceProperties properties) : base((Brivelin.CyCore.Document)null)
 		{
 			int index	= this.objectProps.Add(properties);
 

@@ -47,7 +47,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		/// the specified properties, which are probably a 'default properties' object.
 		/// </summary>
 		/// <param name="defaultProperties"></param>
-		internal TerrainElementWater( TerrainElementWaterProperties defaultProperties ) : base( null )
+		internal TerrainElementWater( TerrainElementWaterProperties defaultProperties ) : base((Brivelin.CyCore.Document)null)
 		{
 			// Unlike the public constructor, this one keeps a reference to the given properties,
 			// so the element follows later changes to them. The dialog preview relies on this.

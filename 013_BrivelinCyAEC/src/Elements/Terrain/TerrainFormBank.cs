@@ -58,7 +58,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             ConstructSolidGeometry();
         }
 
-        internal TerrainFormBank(TerrainFormBankProperties properties) : base(null)
+        internal TerrainFormBank(TerrainFormBankProperties properties) : base((Brivelin.CyCore.Document)null)
         {
             // Get an ID for the object...
             int typeID = objectProps.Add(properties);

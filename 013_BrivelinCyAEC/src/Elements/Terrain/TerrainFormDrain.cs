@@ -56,7 +56,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		/// This constructor has no document, so the terrain top level stays 0.0 and the geometry is
 		/// built around z = 0. The properties preview uses it.
 		/// </summary>
-		internal TerrainFormDrain(TerrainFormDrainProperties properties) : base(null) 
+		internal TerrainFormDrain(TerrainFormDrainProperties properties) : base((Brivelin.CyCore.Document)null) 
 		{
 			int n=this.objectProps.Add(properties);
 			// The passed properties are added without cloning, so this object and the caller share

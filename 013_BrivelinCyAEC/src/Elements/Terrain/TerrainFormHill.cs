@@ -57,7 +57,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		/// Unlike the public constructor, this one keeps the given properties object itself, so the
 		/// element and that object share one state.
 		/// </summary>
-		internal TerrainFormHill(TerrainFormHillProperties defaultProperties) : base(null)
+		internal TerrainFormHill(TerrainFormHillProperties defaultProperties) : base((Brivelin.CyCore.Document)null)
 		{
 			int index = this.objectProps.Add(defaultProperties);
 			defaultProperties.Materials.InstantiateVisuMaterials(true);

@@ -57,7 +57,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
         /// affect this instance.
         /// </summary>
         internal TerrainFormHollow(TerrainFormHollowProperties myProperties)
-            : base(null)
+            : base((Brivelin.CyCore.Document)null)
         {
 
             // no need to clone; the ash3d Interpreter has already created a concrete instance

@@ -54,7 +54,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
         /// to 0.0.
         /// </summary>
         internal TerrainFormPlateau(TerrainFormPlateauProperties newProps)
-            : base(null)
+            : base((Brivelin.CyCore.Document)null)
         {
             objectProps.Add(newProps);
             newProps.Materials.InstantiateVisuMaterials(true);

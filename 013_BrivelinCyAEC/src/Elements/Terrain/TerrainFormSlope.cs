@@ -50,7 +50,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		/// This constructor is used for the dialog preview object. It has no document, so the
 		/// geometry is built with a top level of 0.
 		/// </summary>
-		internal TerrainFormSlope (TerrainFormSlopeProperties localProps) : base(null) {
+		internal TerrainFormSlope (TerrainFormSlopeProperties localProps) : base((Brivelin.CyCore.Document)null) {
 			int propsId = objectProps.Add (localProps);
 			localProps.Materials.InstantiateVisuMaterials (true);
 			CreateControlPointList();
