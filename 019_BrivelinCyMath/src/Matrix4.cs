@@ -355,6 +355,14 @@ namespace Brivelin.CyMath
             m[2, 0] += m[2, 3] * t.x; m[2, 1] += m[2, 3] * t.y; m[2, 2] += m[2, 3] * t.z;
         }
 
+        /// <summary>
+        /// Scales by (sx, sy, sz) after the present transform.
+        /// </summary>
+        public void PostScale(double sx, double sy, double sz)
+        {
+            PostConcat(Scaling(sx, sy, sz));
+        }
+
         public void PreTranslate(Vector3 t)
         {
             Matrix4 tm = Translation(t.x, t.y, t.z);

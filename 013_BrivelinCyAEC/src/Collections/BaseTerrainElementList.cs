@@ -283,7 +283,7 @@ namespace Brivelin.CyAEC.Collections
         }
         System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator()
         {
-            return (IEnumerator)GetEnumerator();
+            return (System.Collections.IEnumerator)GetEnumerator();
         }
         public int IndexOf(BaseTerrainElement value)
         {

@@ -702,7 +702,7 @@ namespace Brivelin.CyAEC.Collections
 
 		System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator()
 		{
-			return (IEnumerator)GetEnumerator();
+			return (System.Collections.IEnumerator)GetEnumerator();
 		}
 
 		/// <summary>

@@ -694,11 +694,11 @@ namespace Brivelin.CyAEC.Elements
 						tempList.Add( arcPolygon );								
 					}
 
-					V2DLine line2 = new V2DLine( new Line2( 0.5 * width, -0.5 * parentDepth, 0.5 * width, -( 0.5 * parentDepth + 0.5 * width ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
-					tempList.Add( line2 );
+					V2DLine jambLine = new V2DLine( new Line2( 0.5 * width, -0.5 * parentDepth, 0.5 * width, -( 0.5 * parentDepth + 0.5 * width ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
+					tempList.Add( jambLine );
 
-					line2 = new V2DLine( new Line2( -0.5 * width, -0.5 * parentDepth, -0.5 * width, -( 0.5 * parentDepth + 0.5 * width ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
-					tempList.Add( line2 );
+					jambLine = new V2DLine( new Line2( -0.5 * width, -0.5 * parentDepth, -0.5 * width, -( 0.5 * parentDepth + 0.5 * width ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
+					tempList.Add( jambLine );
 
 					if ( doorRepresentationProps.DoubleLineDoor )
 					{
@@ -715,17 +715,17 @@ namespace Brivelin.CyAEC.Elements
 							// simplified form.
 							yValue -= ( 0.5 * width - doorRepresentationProps.LineDistance / Util.Tan( Util.ASin( doorRepresentationProps.LineDistance / ( 0.5 * width ) ) ) );
 						}
-						line2 = new V2DLine( new Line2( 0.5 * width - doorRepresentationProps.LineDistance, -0.5 * parentDepth, 0.5 * width - doorRepresentationProps.LineDistance, -( 0.5 * parentDepth + yValue ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
-						tempList.Add( line2 );
+						jambLine = new V2DLine( new Line2( 0.5 * width - doorRepresentationProps.LineDistance, -0.5 * parentDepth, 0.5 * width - doorRepresentationProps.LineDistance, -( 0.5 * parentDepth + yValue ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
+						tempList.Add( jambLine );
 
-						line2 = new V2DLine( new Line2( -0.5 * width + doorRepresentationProps.LineDistance, -0.5 * parentDepth, -0.5 * width + doorRepresentationProps.LineDistance, -( 0.5 * parentDepth + yValue ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
-						tempList.Add( line2 );
+						jambLine = new V2DLine( new Line2( -0.5 * width + doorRepresentationProps.LineDistance, -0.5 * parentDepth, -0.5 * width + doorRepresentationProps.LineDistance, -( 0.5 * parentDepth + yValue ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
+						tempList.Add( jambLine );
 
-						line2 = new V2DLine( new Line2( 0.5 * width, -0.5 * parentDepth, 0.5 * width - doorRepresentationProps.LineDistance, -0.5 * parentDepth ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
-						tempList.Add( line2 );
+						jambLine = new V2DLine( new Line2( 0.5 * width, -0.5 * parentDepth, 0.5 * width - doorRepresentationProps.LineDistance, -0.5 * parentDepth ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
+						tempList.Add( jambLine );
 
-						line2 = new V2DLine( new Line2( -0.5 * width, -0.5 * parentDepth, -0.5 * width + doorRepresentationProps.LineDistance, -0.5 * parentDepth ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
-						tempList.Add( line2 );
+						jambLine = new V2DLine( new Line2( -0.5 * width, -0.5 * parentDepth, -0.5 * width + doorRepresentationProps.LineDistance, -0.5 * parentDepth ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
+						tempList.Add( jambLine );
 					}
 
 					return tempList;

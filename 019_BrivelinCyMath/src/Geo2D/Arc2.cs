@@ -56,6 +56,7 @@ namespace Brivelin.CyMath.Geo2D
         public double StartAngle
         {
             get { return startAngle; }
+            set { startAngle = value; }
         }
 
         public double SweepAngle

@@ -14,6 +14,9 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction {
 	/// <version major="1", minor="0", revision="0" date="2006-08-06" />
 	//*********************************************************
 	public partial class BarArrangementWriter : Writer, IBarArrangementWriter, IBrivelinWriter, IWriter {
+		// stand-in: the bar arrangement file extension is in no file; it holds its own name.
+		internal const string FILE_TYPE_EXTENSION = "FILE_TYPE_EXTENSION";
+
 		#region Construction / Destruction
 		//============================================================
 		// Construction / Destruction
@@ -95,16 +98,16 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction {
 			// create and save preview bitmap first
 			//-----------------------------
 			FileChunk fileChunkPreview = null;
-			View2DControl view = BarEditorDialog.view;
-			if ((bool)base.WriterOptions["GeneratePreview"] && view != null) {
+			View2DControl view = BarEditorDialog._2DControl;
+			if ((bool)base.WriterOptions[Brivelin.PrilaZo.IO.WriterOptions.PreviewKey] && view != null) {
 				try {
 					Bitmap bitmap = view.GetImage(
-						(int)base.WriterOptions["PreviewImageWidth"],
-						(int)base.WriterOptions["PreviewImageHeight"]) as Bitmap;
+						(int)base.WriterOptions[Brivelin.PrilaZo.IO.WriterOptions.PreviewWidthKey],
+						(int)base.WriterOptions[Brivelin.PrilaZo.IO.WriterOptions.PreviewHeightKey]) as Bitmap;
 
 					if (bitmap != null) {
 						fileChunkPreview = BrivelinFile.CreatePreviewChunk(
-							bitmap, (string)base.WriterOptions["PreviewBarArrangementName"], targetFileName);
+							bitmap, (string)base.WriterOptions[Brivelin.PrilaZo.IO.WriterOptions.PreviewNameKey], targetFileName);
 
 						bitmap.Dispose();
 					}

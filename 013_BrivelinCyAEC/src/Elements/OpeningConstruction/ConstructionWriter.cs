@@ -88,14 +88,14 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
             // Initialize drawing preview
             FileChunk previewChunk = null;
             IViewMap viewMap = Application.ActiveViewMap;
-            if ((bool)WriterOptions[Const.IO.PropPreview] && viewMap != null)
+            if ((bool)WriterOptions[Brivelin.PrilaZo.IO.WriterOptions.PreviewKey] && viewMap != null)
             {
                 try
                 {
-                    System.Drawing.Bitmap previewImage = viewMap.GetImage((int)WriterOptions[Const.IO.PropPreviewWidth], (int)WriterOptions[Const.IO.PropPreviewHeight]) as System.Drawing.Bitmap;
+                    System.Drawing.Bitmap previewImage = viewMap.GetImage((int)WriterOptions[Brivelin.PrilaZo.IO.WriterOptions.PreviewWidthKey], (int)WriterOptions[Brivelin.PrilaZo.IO.WriterOptions.PreviewHeightKey]) as System.Drawing.Bitmap;
                     if (previewImage != null)
                     {
-                        previewChunk = BrivelinFile.CreatePreviewChunk(previewImage, (string)WriterOptions[BrivelinChunkIDs.CYG_CHUNDID_PREVIEW_FILE_NAME], pSaveFileName);
+                        previewChunk = BrivelinFile.CreatePreviewChunk(previewImage, (string)WriterOptions[Brivelin.PrilaZo.IO.WriterOptions.PreviewNameKey], pSaveFileName);
                         previewImage.Dispose();
                     }
                 }

@@ -106,7 +106,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 				{
 					if (!param.Handled && param is ParameterFrame)
 					{
-						parent.SetError(string.Format(ResourceHelper.GetString("CID_PTA8024_ErrorFrameParameter"), param.Name));
+						parent.AddError(string.Format(ResourceHelper.GetString("CID_PTA8024_ErrorFrameParameter"), param.Name));
 						param.Handled = true;
 					}
 				}
@@ -114,7 +114,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 
 			if (!shape.Contour.IsValid)
 			{
-				parent.SetError(ResourceHelper.GetString("CID_PTA8024_ErrorFrame"));
+				parent.AddError(ResourceHelper.GetString("CID_PTA8024_ErrorFrame"));
 				shape.Contour.CopyValuesFrom(savedFramePoly);
 				return;
 			}
@@ -126,14 +126,14 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 				// frame has no usable width, so the change is rejected.
 				if (innerPoly == null || !innerPoly.IsValid || innerPoly.NearEqual(shape.Contour))
 				{
-					parent.SetError(ResourceHelper.GetString("CID_PTA8024_ErrorFrame"));
+					parent.AddError(ResourceHelper.GetString("CID_PTA8024_ErrorFrame"));
 					shape.Contour.CopyValuesFrom(savedFramePoly);
 				}
 			}
 			catch (Exception e)
 			{
 				Logging.Log(this, "Exception in ApplyParameters.", e, LoggingType.Warning);
-				parent.SetError(ResourceHelper.GetString("CID_PTA8024_ErrorFrame"));
+				parent.AddError(ResourceHelper.GetString("CID_PTA8024_ErrorFrame"));
 				shape.Contour.CopyValuesFrom(savedFramePoly);
 			}
 

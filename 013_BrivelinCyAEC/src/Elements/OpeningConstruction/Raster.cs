@@ -289,7 +289,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 					if (parameter.Handled == false && 
 							parameter is ParameterRaster)
 					{
-						parent.ShowNotification(string.Format(ResourceHelper.GetString("strUnhandledConstructionParamsFound"), 
+						parent.AddError(string.Format(ResourceHelper.GetString("strUnhandledConstructionParamsFound"), 
 																									parameter.Name)
 																									);
 						parameter.Handled = true;
@@ -470,7 +470,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 				// Construction segment isn't long enough for any restrictions.
 				if (x1 == 0 || x1 >= upper)
 				{
-					parent.ShowNotification(ResourceHelper.GetString("strSegmentTooShort"));
+					parent.AddError(ResourceHelper.GetString("strSegmentTooShort"));
 					parameter.Handled = true;
 					return;
 				}
@@ -546,7 +546,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 				// Construction segment isn't long enough for any restrictions.
 				if (x1 == 0 || x1 >= upper || y == 0 || y >= upper)
 				{
-					parent.ShowNotification(ResourceHelper.GetString("strSegmentTooShort"));
+					parent.AddError(ResourceHelper.GetString("strSegmentTooShort"));
 					parameter.Handled = true;
 					return;
 				}

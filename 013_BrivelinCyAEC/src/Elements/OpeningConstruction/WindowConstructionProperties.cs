@@ -26,12 +26,12 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
         private BaseWindowConstruction previewObject;
         
         public WindowConstructionProperties()
-            : base(typeof(BaseWindowConstruction), AECCategoryType.WindowConstructions, true)
+            : base(typeof(BaseWindowConstruction), (int)AECCategoryType.WindowConstructions, true)
         {
         }
 
         public WindowConstructionProperties(bool createDefaultConstruction) : base(typeof(BaseWindowConstruction),
-                                                                                   AECCategoryType.
+                                                                                   (int)AECCategoryType.
                                                                                        WindowConstructions,
                                                                                    createDefaultConstruction)
         {}

@@ -31,6 +31,15 @@ namespace Brivelin.CyAEC.Elements.Terrain
     [Serializable()]
     public class TerrainFormHollowProperties : AECProperties, ICyDialogPageProvider, ICyDialogDefaultsProvider, ICyDialogPreviewProvider
     {
+        // serialization and option names (stand-in: the table is in no file; each holds its own name)
+        private const string cvHeightTag = "cvHeightTag";
+        private const string cvRect = "cvRect";
+        private const string cvRect2 = "cvRect2";
+        private const string cvSegmentsTag = "cvSegmentsTag";
+        private const string cvLinePropsTag = "cvLinePropsTag";
+        private const string cvFillPropsTag = "cvFillPropsTag";
+        private const string cvCombineModeTag = "cvCombineModeTag";
+
         private double height;
         private Rect2 rect;
         private int segments;

@@ -30,6 +30,7 @@ namespace Brivelin.PrilaZo.IO
         public static string PreviewWidthKey { get { return Strings.StringsArray[381]; } }
         public static string PreviewHeightKey { get { return Strings.StringsArray[382]; } }
         public static string IncludeObjectsKey { get { return Strings.StringsArray[383]; } }
+        public static string PreviewNameKey { get { return Strings.StringsArray[112]; } }
 
         /// <summary>
         /// Adds default <see cref="FileWriter"/> preview properties
