@@ -299,10 +299,10 @@ namespace Brivelin.CyAEC.Materials
 							// load material.
 							AECMaterialContainer.DataPack pack = new AECMaterialContainer.DataPack();
 							pack.material = CygFile.DecodeMaterialChunk(chunk,
-								ref pack.objectGuid,
-								ref pack.textureGuid,
-								ref pack.normalMapGuid,
-								ref pack.stringGuid,
+								out pack.objectGuid,
+								out pack.textureGuid,
+								out pack.normalMapGuid,
+								out pack.stringGuid,
 								true);
 							strBuffer.EntryGuidBuffer.Add(pack);
 						}

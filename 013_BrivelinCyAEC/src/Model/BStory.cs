@@ -3858,7 +3858,7 @@ namespace Brivelin.CyAEC.Model
 
 						if (grzInRe.Hit)
 						{
-							if (grzInRe.Type == Intersection2.LineIntersectionType.Segment)
+							if (grzInRe.Type == Intersection2.LineIntersectionType.InsideBoth)
 							{
 								return rightSegment;
 							}
@@ -3872,7 +3872,7 @@ namespace Brivelin.CyAEC.Model
 
 						if (grzInRe.Hit)
 						{
-							if (grzInRe.Type == Intersection2.LineIntersectionType.Segment)
+							if (grzInRe.Type == Intersection2.LineIntersectionType.InsideBoth)
 							{
 								return rightSegment;
 							}
@@ -3891,7 +3891,7 @@ namespace Brivelin.CyAEC.Model
 
 						if (grzInRe.Hit)
 						{
-							if (grzInRe.Type == Intersection2.LineIntersectionType.Segment)
+							if (grzInRe.Type == Intersection2.LineIntersectionType.InsideBoth)
 							{
 								return leftSegment;
 							}
@@ -3902,7 +3902,7 @@ namespace Brivelin.CyAEC.Model
 
 						if (grzInRe.Hit)
 						{
-							if (grzInRe.Type == Intersection2.LineIntersectionType.Segment)
+							if (grzInRe.Type == Intersection2.LineIntersectionType.InsideBoth)
 							{
 								return leftSegment;
 							}
@@ -3967,14 +3967,14 @@ namespace Brivelin.CyAEC.Model
 			// intersect the neighbouring parallel lines
 			Vector2 point = new Vector2();
 
-			if (nl[0].IntersectLine (nl[nl.Count-1], 1e-10, point) != Line2.IntersectLineResult.NoIntersection)
+			if (nl[0].IntersectLine (nl[nl.Count-1], 1e-10, point) != Line2.IntersectLineResult.None)
 			{
 				int nd = poly.Points.Add (new Vector2(point));
 			}
 
 			for (int ind = 0; ind < nl.Count - 1; ind++) 
 			{
-				if (nl[ind].IntersectLine (nl[ind+1], 1e-010, point) != Line2.IntersectLineResult.NoIntersection)
+				if (nl[ind].IntersectLine (nl[ind+1], 1e-010, point) != Line2.IntersectLineResult.None)
 				{
 					int nd = poly.Points.Add (new Vector2(point));
 				}

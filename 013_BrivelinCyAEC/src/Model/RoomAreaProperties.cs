@@ -14,6 +14,13 @@ namespace Brivelin.CyAEC.Model
 	[Serializable]
 	public partial class RoomAreaProperties : BaseProperties, ICyDialogPageProvider, ICyDialogDefaultsProvider
 	{
+		// serialization names (stand-in: the table is in no file; each holds its own name)
+		private const string ContributionFactorName = "ContributionFactorName";
+		private const string AreaTypeName = "AreaTypeName";
+		private const string BoundsName = "BoundsName";
+		// the room's area data: a sub-type of the room's properties apart from its plain properties (0)
+		private static class ElementType { public const int Administration = 1; }
+
 		#region Constructors and Destructor
 
 		/// <summary>

@@ -108,7 +108,7 @@ namespace Brivelin.CyAEC.Settings
 							BStory Story = Brivelin.CyAEC.AECManager.GetStoryFromFoil(CyCore.Application.ActiveDocument, CyCore.Application.ActiveFoil);
 							if (Story != null)
 							{
-								AECManager.MeCalculateGroundPlan(Story, true);
+								AECManager.MeCalculateGroundPlan(Story, true, null);
 							}
 
 							AECManager.Settings.Diverse.AutoWallClipping = tmpAutowallclipping;
@@ -155,7 +155,7 @@ namespace Brivelin.CyAEC.Settings
 					BStory Story = Brivelin.CyAEC.AECManager.GetStoryFromFoil(CyCore.Application.ActiveDocument, CyCore.Application.ActiveFoil);
 					if (Story != null)
 					{
-						AECManager.MeCalculateGroundPlan(Story, true);
+						AECManager.MeCalculateGroundPlan(Story, true, null);
 					}
 
 					// If the rebuild throws, this restore is skipped and the global flag stays
