@@ -461,7 +461,7 @@ namespace Brivelin.CyAEC
                                         else
                                         {
                                             //clip only walls reaching into the roof
-                                            Solid roofSolid = GetRoofSolidOfGivenType(env, roof, eRoofSolidTyp.AboveConstructionLayer, true, false, false);
+                                            Solid roofSolid = GetRoofSolid(env, roof, eRoofSolidTyp.AboveConstructionLayer, true, false, false);
                                             // The roof solid is cloned before the intersection so
                                             // the cached roof solid is not changed.
                                             if (!wall.HullSolid.Intersectioned((Solid)roofSolid.Clone()).IsEmpty)
@@ -529,16 +529,16 @@ namespace Brivelin.CyAEC
                     BaseRoof BaseRoofItem = (BaseRoof)enumerator.Current;
 
                     //Intersect each wall with the complete roofing solid
-                    roofClipWholeSolids.Add(AECManager.GetRoofSolidOfGivenType(Env, BaseRoofItem, eRoofSolidTyp.AboveConstructionLayer, true, false, false));
+                    roofClipWholeSolids.Add(AECManager.GetRoofSolid(Env, BaseRoofItem, eRoofSolidTyp.AboveConstructionLayer, true, false, false));
 
                     //Intersect walls with the cladding layer relative to raffers
-                    roofClipTopSideSolids.Add(AECManager.GetRoofSolidOfGivenType(Env, BaseRoofItem, eRoofSolidTyp.AboveRaftersCladding, true, false, false));
+                    roofClipTopSideSolids.Add(AECManager.GetRoofSolid(Env, BaseRoofItem, eRoofSolidTyp.AboveRaftersCladding, true, false, false));
 
                     //List of solids of internal cladding layer clip objects
-                    innerCladdingClipSolids.Add(AECManager.GetRoofSolidOfGivenType(Env, BaseRoofItem, eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, false, true, false));
+                    innerCladdingClipSolids.Add(AECManager.GetRoofSolid(Env, BaseRoofItem, eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, false, true, false));
 
                     //List of solids of roof construction clip objects
-                    ceilingClipSolids.Add(AECManager.GetRoofSolidOfGivenType(Env, BaseRoofItem, eRoofSolidTyp.AboveConstructionLayer, false, false, false));
+                    ceilingClipSolids.Add(AECManager.GetRoofSolid(Env, BaseRoofItem, eRoofSolidTyp.AboveConstructionLayer, false, false, false));
                 }
             }
 

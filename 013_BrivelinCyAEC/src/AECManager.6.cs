@@ -50,7 +50,7 @@ namespace Brivelin.CyAEC
                             // always the route into the result.
                             if (floorZi >= (r.GetLevelZ() + r.RoofCladdingBottom.Min.z))
                             {
-                                addObject(intersectedObj, f);
+                                AddUniqueItemsToList(intersectedObj, f);
                             }
                         }
                     }
@@ -68,7 +68,7 @@ namespace Brivelin.CyAEC
                                 // wall's intersected top-view edges lies inside the floor contour.
                                 if (f.Contour.IsAnyPointInside(w.TopViewEdgesIntersected))
                                 {
-                                    addObject(intersectedObj, f);
+                                    AddUniqueItemsToList(intersectedObj, f);
                                 }
                             }
                         }
@@ -86,7 +86,7 @@ namespace Brivelin.CyAEC
                             {
                                 if (f.Contour.IsAnyPointInside(rasten.TopViewEdgesIntersected))
                                 {
-                                    addObject(intersectedObj, f);
+                                    AddUniqueItemsToList(intersectedObj, f);
                                 }
                             }
                         }
@@ -110,7 +110,7 @@ namespace Brivelin.CyAEC
                             scht2d.Transform(scht.Transformation.Matrix);
                             if ((f.Contour.IsAnyPointInside(scht2d)))
                             {
-                                addObject(intersectedObj, f);
+                                AddUniqueItemsToList(intersectedObj, f);
                             }
                         }
                     }
@@ -130,7 +130,7 @@ namespace Brivelin.CyAEC
                             supp2dBB.Transform(support.Transformation.Matrix);
                             if ((f.Contour.IsAnyPointInside(supp2dBB)))
                             {
-                                addObject(intersectedObj, f);
+                                AddUniqueItemsToList(intersectedObj, f);
                             }
                         }
                     }
@@ -203,7 +203,7 @@ namespace Brivelin.CyAEC
                     SolidCollList roofSolids = new SolidCollList();
                     foreach (BaseRoof r in intersectingRoof)
                     {
-                        int i = roofSolids.Add(AECManager.GetSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
+                        int i = roofSolids.Add(AECManager.GetRoofSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
                     }
                     analyzeSolids.AddRange(roofSolids);
                 }
@@ -375,12 +375,12 @@ namespace Brivelin.CyAEC
                             // roof cladding.
                             if ((storey.Level + s.Height) >= (r.GetLevelZ() + r.RoofCladdingBottom.Min.z))
                             {
-                                Solid sRoof = AECManager.GetSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
+                                Solid sRoof = AECManager.GetRoofSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
                                 // A clone of the roof solid is intersected, so the solid returned
                                 // by GetSolid is not altered by the test.
                                 if (!(s.HullSolid.Intersectioned((Solid)sRoof.Clone())).IsEmpty)
                                 {
-                                    addObject(sachen, s);
+                                    AddUniqueItemsToList(sachen, s);
                                 }
                             }
                         }
@@ -403,7 +403,7 @@ namespace Brivelin.CyAEC
                                 supp2dBB.Transform(s.Transformation.Matrix);
                                 if ((c.Contour.IsAnyPointInside(supp2dBB)))
                                 {
-                                    addObject(sachen, s);
+                                    AddUniqueItemsToList(sachen, s);
                                 }
                             }
                         }
@@ -429,7 +429,7 @@ namespace Brivelin.CyAEC
             {
                 foreach (BaseRoof r in intersectingRoof)
                 {
-                    int i = toClipRoof.Add(AECManager.GetSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
+                    int i = toClipRoof.Add(AECManager.GetRoofSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
                 }
             }
             if (intersectingCeilings != null)

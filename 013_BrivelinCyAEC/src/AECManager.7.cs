@@ -52,7 +52,7 @@ namespace Brivelin.CyAEC
                                     // opening solid is cloned so the test does not consume it.
                                     if (!(opening.Parent is BaseWall) && !solid.Intersectioned((Solid) opening.OpeningSolid.Clone()).IsEmpty)
                                     {
-                                        AddToObjColl(obList, opening);
+                                        AddUniqueItemsToList(obList, opening);
                                     }
                                 }
                             }
@@ -92,7 +92,7 @@ namespace Brivelin.CyAEC
                             // the ceiling contour, not only when it is fully covered.
                             if (ceiling.Contour.IsAnyPointInside(contour))
                             {
-                                AddToObjColl(obList, chimney);
+                                AddUniqueItemsToList(obList, chimney);
                             }
                         }
                     }
@@ -193,8 +193,8 @@ namespace Brivelin.CyAEC
                         {
                             // Each roof contributes two solids, the part above the internal
                             // cladding and the part below the top side of the cladding layer.
-                            int num2 = solids.Add(GetRoofSolidFromRoof(environment, roof, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, true));
-                            int num3 = solids.Add(GetRoofSolidFromRoof(environment, roof, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, true, true, true));
+                            int num2 = solids.Add(GetRoofSolid(environment, roof, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, true));
+                            int num3 = solids.Add(GetRoofSolid(environment, roof, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, true, true, true));
                         }
                     }
                     // All solids are clipped in a single call before rooflight openings are cut,
@@ -280,13 +280,13 @@ namespace Brivelin.CyAEC
                         // Any other room is tested against every roof, one at a time.
                         if (room.IsClippedByRoof())
                         {
-                            AddToObjColl(obList, room);
+                            AddUniqueItemsToList(obList, room);
                         }
                         else
                         {
                             foreach (BaseRoof roof in refObjects)
                             {
-                                Solid solid = GetRoofSolidFromRoof(environment, roof, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
+                                Solid solid = GetRoofSolid(environment, roof, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
                                 // The volume solid is created on demand, because an empty volume
                                 // would never intersect a roof.
                                 if (room.VolumeSolid.IsEmpty)
@@ -295,7 +295,7 @@ namespace Brivelin.CyAEC
                                 }
                                 if (!room.VolumeSolid.Intersectioned((Solid) solid.Clone()).IsEmpty)
                                 {
-                                    AddToObjColl(obList, room);
+                                    AddUniqueItemsToList(obList, room);
                                 }
                             }
                         }
@@ -311,7 +311,7 @@ namespace Brivelin.CyAEC
                             // ceiling contour.
                             if (ceiling.Contour.IsAnyPointInside(room2.Contour))
                             {
-                                AddToObjColl(obList, room2);
+                                AddUniqueItemsToList(obList, room2);
                             }
                         }
                     }
@@ -332,7 +332,7 @@ namespace Brivelin.CyAEC
                             // against each room's contour.
                             if (room3.Contour.IsAnyPointInside(contour))
                             {
-                                AddToObjColl(obList, room3);
+                                AddUniqueItemsToList(obList, room3);
                             }
                         }
                     }
@@ -353,7 +353,7 @@ namespace Brivelin.CyAEC
                             poly2.Transform(support.Transformation.Matrix);
                             if (room4.Contour.IsAnyPointInside(poly2))
                             {
-                                AddToObjColl(obList, room4);
+                                AddUniqueItemsToList(obList, room4);
                             }
                         }
                     }
@@ -400,7 +400,7 @@ namespace Brivelin.CyAEC
                     {
                         foreach (BaseRoof roof in roofsColl)
                         {
-                            int num3 = solids.Add(GetRoofSolidFromRoof(environment, roof, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
+                            int num3 = solids.Add(GetRoofSolid(environment, roof, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
                         }
                     }
                     if (supportsColl != null)

@@ -104,13 +104,13 @@ namespace Brivelin.CyAEC
         // The seven lists differ in solid type and in the three flags passed; lists with the same
         // solid type must keep their own flag combination, because each one feeds a different cut
         // below.
-        PllSolAboveConstrLayerList     = BuildRoofSolidList(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
-        PllSolAboveConstrLayerOpenList = BuildRoofSolidList(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, false, false, false);
-        PllSolAboveRaftersList         = BuildRoofSolidList(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveRaftersCladding, true, false, false);
-        PllSolBelowIntCladdingList     = BuildRoofSolidList(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, false, true, false);
-        PllSolAboveIntCladdingList     = BuildRoofSolidList(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, false);
-        PllSolAboveIntCladdingAllList  = BuildRoofSolidList(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, true);
-        PllSolBelowIntCladdingAllList  = BuildRoofSolidList(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, true, true, true);
+        PllSolAboveConstrLayerList     = GetRoofSolid(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
+        PllSolAboveConstrLayerOpenList = GetRoofSolid(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, false, false, false);
+        PllSolAboveRaftersList         = GetRoofSolid(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveRaftersCladding, true, false, false);
+        PllSolBelowIntCladdingList     = GetRoofSolid(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, false, true, false);
+        PllSolAboveIntCladdingList     = GetRoofSolid(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, false);
+        PllSolAboveIntCladdingAllList  = GetRoofSolid(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, true);
+        PllSolBelowIntCladdingAllList  = GetRoofSolid(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, true, true, true);
       }
 
       BaseObjectCollList PllBChimneyList = Environment.GetObjects(SearchScope, null, typeof(BaseChimney));
