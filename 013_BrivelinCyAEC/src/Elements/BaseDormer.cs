@@ -392,7 +392,7 @@ namespace Brivelin.CyAEC.Elements
 						// Inform other objects that are depending on me:
 						// Clear the outdated data in the other objects so that
 						// it will be updated anew BEFORE the editing is finished.
-						FireBaseObjectModifiedEvent( BaseObjectEventDescription.RECALC );
+						FireBaseObjectModifiedEvent( BaseObjectEventDescription.RECALC, null );
 
 						// Removing and reinserting refreshes this dormer in the views with its new
 						// solids.

@@ -39,7 +39,7 @@ namespace Brivelin.CyAEC.Model {
             // A room text without a parent room after loading is queued in UnparentedObjects for
             // later handling instead of being dropped.
             if (Parent == null) {
-                CyAEC.Model.AECManager.UnparentedObjects.Add(this);
+                CyAEC.AECManager.UnparentedObjects.Add(this);
             }
         }
 
