@@ -17,7 +17,9 @@ namespace Brivelin.CyCore
       AddPoints          = 2,
       RemovePoints       = 4,
       // names of other versions the 013 files use: same-meaning values, the rest added at the end.
-      Exchange = 0x8
+      Exchange = 0x8,
+      ChangeBegin = 0x10,
+      ChangeEnd = 0x20
 
    }
  

@@ -70,7 +70,9 @@ namespace Brivelin.CyMath {
 			Positive = CounterClockwise,
 			WindingOdd = 2,
 			// names of other versions the 013 files use: same-meaning values, the rest added at the end.
-			NegPositive
+			NegPositive,
+			/// <summary>Not a winding of any polygon: setting it reverses the points.</summary>
+			UsingWindingRule
 		}
 
 		/// <summary>

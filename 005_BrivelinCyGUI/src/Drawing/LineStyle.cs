@@ -11,6 +11,8 @@ namespace Brivelin.CyGUI.Drawing
         DIN_128_21,
         CustomTemplate,
         CustomTemplateExcursion,
-        EndArrow1
+        EndArrow1,
+        // names of other versions the 013 files use, added at the end.
+        Thick
 	}
 }

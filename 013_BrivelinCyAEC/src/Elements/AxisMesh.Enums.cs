@@ -35,7 +35,10 @@ namespace Brivelin.CyAEC.Elements
 		DivideRoom = 5,
 		Dormer = 6,
 		UnderBeam = 7,
-		UpstandBeam = 8
+		UpstandBeam = 8,
+		// the insertion wall types of other versions (IsInsertionWall reads them as a range).
+		MasterExternal = 9,
+		MasterInternal = 10
 	}
 	public enum bearerAreaType
 	{

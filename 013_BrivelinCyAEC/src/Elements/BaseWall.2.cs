@@ -144,7 +144,7 @@ namespace Brivelin.CyAEC.Elements
             }
 
             // Winding is forced CCW before the outline is swept upward by Height from the base z.
-            poly.Winding = Util.WindingRule.CCW;
+            poly.Winding = Util.WindingRule.CounterClockwise;
 
             // An invalid outline leaves hullSolid as a new, empty solid rather than null.
             if (poly.IsValid)
@@ -937,7 +937,7 @@ namespace Brivelin.CyAEC.Elements
             inner1Segments.Closed = true;
             int topPolyIndex = polyList.Add(new Poly3(inner1Segments, polyHeight + Height));
             matIDs.Add(topMatID);
-            inner1Segments.Winding = Util.WindingRule.CW;
+            inner1Segments.Winding = Util.WindingRule.Clockwise;
             int bottomPolyIndex = polyList.Add(new Poly3(inner1Segments, polyHeight));
             int bottomMatIndex = matIDs.Add(bottomMatID);
 

@@ -280,7 +280,7 @@ namespace Brivelin.CyAEC.Elements
       solid.Construct(faces, materials);
       // This replaces the texture matrix set at the start, so that earlier inverted matrix has no
       // lasting effect.
-      solid.TextureMatrixInverted = new Matrix34(this.CenterLine.p1, this.CenterLine.p2, overrideLen: true);
+      solid.TextureMatrixInverted = new Matrix34(this.CenterLine.p1, this.CenterLine.p2, true);
       // The layer object is stored as the tag so later code can map the solid back to its layer.
       // MaterialInfo is set only when a material exists for this index.
       solid.Tag = LayoutProps.Layers[layerIndex];
@@ -516,19 +516,19 @@ namespace Brivelin.CyAEC.Elements
               {
                 next = 0;
               }
-              if (poly.Points[i].OnLineSegment(topViewEdgesIntersected[0], topViewEdgesIntersected[1], testExtremeties: true))
+              if (poly.Points[i].OnLineSegment(topViewEdgesIntersected[0], topViewEdgesIntersected[1], true))
               {
-                if (poly.Points[next].OnLineSegment(topViewEdgesIntersected[0], topViewEdgesIntersected[1], testExtremeties: true))
+                if (poly.Points[next].OnLineSegment(topViewEdgesIntersected[0], topViewEdgesIntersected[1], true))
                 {
                   poly.MoveEdgeParallel(i, DefaultOpeningExtrudeFaces);
                   moved = true;
                 }
               }
-              if (!poly.Points[i].OnLineSegment(topViewEdgesIntersected[2], topViewEdgesIntersected[3], testExtremeties: true))
+              if (!poly.Points[i].OnLineSegment(topViewEdgesIntersected[2], topViewEdgesIntersected[3], true))
               {
                 continue;
               }
-              if (poly.Points[next].OnLineSegment(topViewEdgesIntersected[2], topViewEdgesIntersected[3], testExtremeties: true))
+              if (poly.Points[next].OnLineSegment(topViewEdgesIntersected[2], topViewEdgesIntersected[3], true))
               {
                 poly.MoveEdgeParallel(i, DefaultOpeningExtrudeFaces);
                 moved = true;

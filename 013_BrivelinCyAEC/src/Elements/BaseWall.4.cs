@@ -150,7 +150,7 @@ namespace Brivelin.CyAEC.Elements
 							edgeEnd = 3;
 						}
 						//
-						Poly2List clipped = Poly2Clipper.Clip(Poly2Clipper.OperationType.INTERSECTION, new Poly2Ex(gapPoly), cutOuts);
+						Poly2List clipped = Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, new Poly2Ex(gapPoly), cutOuts);
 						if ((clipped != null) && (clipped.Count > 0))
 						{
 							foreach (Poly2 piece in clipped)

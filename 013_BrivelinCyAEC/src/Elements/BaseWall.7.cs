@@ -609,7 +609,7 @@ namespace Brivelin.CyAEC.Elements
 
                 if (this.showTopViewEdges)
                 {
-                    LineProperties lp = new LineProperties(LineStyle.Continuous, 0, System.Drawing.Color.Black);
+                    LineProperties lp = new LineProperties(LineStyle.Solid, 0, System.Drawing.Color.Black);
                     viewMan.InsertLineSegment(this, new Vector3(topViewEdges[0]), new Vector3(topViewEdges[1]), lp, V2DObjectBehaviorFlags.SelectionNotSensitive | V2DObjectBehaviorFlags.MoveToBack);
                     viewMan.InsertLineSegment(this, new Vector3(topViewEdges[1]), new Vector3(topViewEdges[2]), lp, V2DObjectBehaviorFlags.SelectionNotSensitive | V2DObjectBehaviorFlags.MoveToBack);
                     viewMan.InsertLineSegment(this, new Vector3(topViewEdges[2]), new Vector3(topViewEdges[3]), lp, V2DObjectBehaviorFlags.SelectionNotSensitive | V2DObjectBehaviorFlags.MoveToBack);
@@ -665,7 +665,7 @@ namespace Brivelin.CyAEC.Elements
 
                     if (AECManager.Settings.Diverse.Wallaxisshow)  //job:153284 to correct centerline side view assignment
                     {
-                        LineProperties lpArrow = new LineProperties(LineStyle.Continuous, 0.2f, System.Drawing.Color.Blue);
+                        LineProperties lpArrow = new LineProperties(LineStyle.Solid, 0.2f, System.Drawing.Color.Blue);
                         double headLength = 0.25;
                         double arrowHeight = 0.05;
 

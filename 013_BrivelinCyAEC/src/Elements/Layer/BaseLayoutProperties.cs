@@ -439,7 +439,7 @@ namespace Brivelin.CyAEC.Elements.Layer
 				// check for preset
 				CyConfigOption presetOption = cat.Options[AECManager.ConfigOption_DefaultPresetFile];
 
-				if (presetOption != null && presetOption.ValueType == CyConfigValueType.FilePath && presetOption.Value != null)
+				if (presetOption != null && presetOption.ValueType == CyConfigValueType.SystemString && presetOption.Value != null)
 				{
 					string defPresetFile = (string)presetOption.Value;
 
@@ -650,7 +650,7 @@ namespace Brivelin.CyAEC.Elements.Layer
 
 			this.CopyValuesFrom(new BaseLayoutProperties(base.BaseObjectType, base.BaseObjectSubType, true));
 			CyDialogDefaultsEventArgs e = new CyDialogDefaultsEventArgs();
-			e.ConfigCategory = GlobalConfig.Categories[this.GetCategoryName(CyConfigCategoryType.Defaults)];
+			e.ConfigCategory = GlobalConfig.Categories[this.GetCategoryName(CyConfigCategoryType.DefaultData)];
 			// The returned success flag is ignored. Without stored defaults, the built-in layout
 			// from the constructor remains.
 			this.ReadDefaults(e);
@@ -852,7 +852,7 @@ namespace Brivelin.CyAEC.Elements.Layer
 					{
 						// fix the bearer fillstyle (which shows upon selection to render details)
 						if (base.BaseObjectType == typeof(BaseBearer))
-							mat.FillStyle.FillStyle = FillStyle.None;
+							mat.FillStyle.FillStyle = FillStyle.Empty;
 
 						int matIndex = this.Materials.Add(mat);
 					}

@@ -132,7 +132,7 @@ namespace Brivelin.CyAEC.Elements.Layer
           for (int j = 0; j < textureList.Count; j++)
           {
             ITexture tex = textureList[j];
-            chunk = CygFile.CreateTextureChunk(tex, FileEmbeddingType.Embedded);
+            chunk = CygFile.CreateTextureChunk(tex, FileEmbeddingType.Always);
             if (chunk != null)
               chnksFile.Chunks.Add(chunk);
           }

@@ -70,13 +70,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 		{
 			DataVersion			= 4;
 			wallType			= (WallType)subType;
-			preferedPageDialog	= PageDialogType.Type2;
+			preferedPageDialog	= PageDialogType.TreeDialog;
 			
 			// Dormer walls always use the outer wall type and the other page dialog, whatever
 			// subType was passed in.
 			if (baseObjectType == typeof(BaseDormer))
 			{
-				preferedPageDialog	= PageDialogType.Type1;
+				preferedPageDialog	= PageDialogType.ListDialog;
 				wallType			= WallType.Outer;
 			}
 			
@@ -132,11 +132,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 
 			if (wallType == WallType.UnderBeam)
 			{
-        		wallFaceProps.PenStyle = PenStyle.DashStyle;
+        		wallFaceProps.PenStyle = PenStyle.Dash;
 			}
 			else if (wallType == WallType.DivideRoom)
 			{
-				wallFaceProps.PenStyle = PenStyle.DashDotStyle;
+				wallFaceProps.PenStyle = PenStyle.DashDot;
 			}
 	        
 			// Beams get four separate copies of the face line style. All other wall types get one

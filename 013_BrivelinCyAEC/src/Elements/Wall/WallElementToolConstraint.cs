@@ -528,7 +528,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         {
                             this.mCursoringObject.ConstructSolidGeometry();
                         
-                            tool.UpdateAllViews(ViewUpdateReason.Minimum);
+                            tool.UpdateAllViews(ViewUpdateReason.ReplaceCursor);
                         } // End if...
                     } // End if...
                     // The state is copied, not the reference, so the next call compares against
