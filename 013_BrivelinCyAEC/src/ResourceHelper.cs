@@ -33,6 +33,18 @@ namespace Brivelin.CyAEC
 			return name;
 		}
 
+		/// <summary>A numbered string: the id as text ("#id").</summary>
+		public static string GetString(int id)
+		{
+			return "#" + id;
+		}
+
+		/// <summary>A string of a named table: the key's name.</summary>
+		public static string GetString(string table, string name)
+		{
+			return name;
+		}
+
 		public static string GetResourceString(string name)
 		{
 			return GetString(name);

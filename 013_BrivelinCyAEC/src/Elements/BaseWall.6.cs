@@ -202,7 +202,7 @@ namespace Brivelin.CyAEC.Elements {
                 ++matCounter;
               }
               else {
-                segment.SetInnerMat(Props.Materials[lateralMatID]);
+                segment.SetInnerMat((Brivelin.CyAEC.Materials.AECMaterial)Props.Materials[lateralMatID]);
                 ++matCounter;
               }
               break;
@@ -235,7 +235,7 @@ namespace Brivelin.CyAEC.Elements {
                 ++matCounter;
               }
               else {
-                segment.SetInnerMat(Props.Materials[lateralMatID]);
+                segment.SetInnerMat((Brivelin.CyAEC.Materials.AECMaterial)Props.Materials[lateralMatID]);
                 ++matCounter;
               }
               break;
@@ -367,7 +367,7 @@ namespace Brivelin.CyAEC.Elements {
         foreach (WallSegment segment in WallSides[0].Segments) {
           if (segment.MatID <= lateralMatID) continue;
           if (matIDs.Contains(segment.MatID)) {
-            Brivelin.CyAEC.Materials.AECMaterial material = Props.Materials[Props.Materials.Count - 1];
+            Brivelin.CyAEC.Materials.AECMaterial material = (Brivelin.CyAEC.Materials.AECMaterial)Props.Materials[Props.Materials.Count - 1];
             segment.SetInnerMat(material);
           }
           if (!matIDs.Contains(segment.MatID)) {
@@ -378,7 +378,7 @@ namespace Brivelin.CyAEC.Elements {
         foreach (WallSegment segment in WallSides[2].Segments) {
           if (segment.MatID <= lateralMatID) continue;
           if (matIDs.Contains(segment.MatID)) {
-            Brivelin.CyAEC.Materials.AECMaterial material = Props.Materials[Props.Materials.Count - 1];
+            Brivelin.CyAEC.Materials.AECMaterial material = (Brivelin.CyAEC.Materials.AECMaterial)Props.Materials[Props.Materials.Count - 1];
             segment.SetInnerMat(material);
           }
           if (!matIDs.Contains(segment.MatID)) {
@@ -440,7 +440,7 @@ namespace Brivelin.CyAEC.Elements {
             // && binds tighter than ||, so any segment whose ID is past the end of the list is
             // reassigned, as well as inside segments that are still lateral.
             if (segment.IsInside && segment.MatID <= lateralMatID || segment.MatID >= Props.Materials.Count) {
-              Brivelin.CyAEC.Materials.AECMaterial material = Props.Materials[Props.Materials.Count - 1];
+              Brivelin.CyAEC.Materials.AECMaterial material = (Brivelin.CyAEC.Materials.AECMaterial)Props.Materials[Props.Materials.Count - 1];
               segment.SetInnerMat(material);
             }
           }

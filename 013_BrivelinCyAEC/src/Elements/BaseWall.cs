@@ -219,8 +219,8 @@ namespace Brivelin.CyAEC.Elements
 			this.drawingPriority = AECManager.wallDrawingPriority;
 
 			// These handlers are removed again in Dispose(true).
-			objectDocument.SelectingBaseObject += new SelectObjectEventHandler(SelectExternalDocBaseObject);
-			objectDocument.DeselectingBaseObject += new SelectObjectEventHandler(DeselectExternalDocBaseObject);
+			objectDocument.SelectingBaseObject += new SelectObjectEventHandler(MD_SelectBaseObject);
+			objectDocument.DeselectingBaseObject += new SelectObjectEventHandler(MD_DeselectBaseObject);
 		}
 
 		
@@ -230,7 +230,7 @@ namespace Brivelin.CyAEC.Elements
 		internal BaseWall(Vector3 startPoint, Vector3 endPoint, double ll,
 			double ul,
 			BaseWallProperties wallProps, BaseLayoutProperties layoutProps)
-			: base(null)
+			: base((Document)null)
 		{
 			// Unlike the public constructor, this one has no document, builds no solid and
 			// subscribes to no document events. The property objects passed in are used directly
@@ -330,8 +330,8 @@ namespace Brivelin.CyAEC.Elements
 			#endregion
 			if (this.objectDocument != null)
 			{
-				this.objectDocument.SelectingBaseObject += new SelectObjectEventHandler(this.SelectExternalDocBaseObject);
-				this.objectDocument.DeselectingBaseObject += new SelectObjectEventHandler(this.DeselectExternalDocBaseObject);
+				this.objectDocument.SelectingBaseObject += new SelectObjectEventHandler(this.MD_SelectBaseObject);
+				this.objectDocument.DeselectingBaseObject += new SelectObjectEventHandler(this.MD_DeselectBaseObject);
 			}
 		}
 
@@ -405,8 +405,8 @@ namespace Brivelin.CyAEC.Elements
 					{
                         // This unsubscribes the handlers added in the constructors, so the
                         // document no longer keeps the wall reachable.
-                        objectDocument.SelectingBaseObject -= new SelectObjectEventHandler(this.SelectExternalDocBaseObject);
-                        objectDocument.DeselectingBaseObject -= new SelectObjectEventHandler(this.DeselectExternalDocBaseObject);
+                        objectDocument.SelectingBaseObject -= new SelectObjectEventHandler(this.MD_SelectBaseObject);
+                        objectDocument.DeselectingBaseObject -= new SelectObjectEventHandler(this.MD_DeselectBaseObject);
 
 						if (hullSolid != null)
 							hullSolid.Dispose();
@@ -658,14 +658,14 @@ namespace Brivelin.CyAEC.Elements
                             {
                                 foreach (BaseWall wall in wallsToUpdate)
                                 {
-                                    AECManager.UpdateOneWall(wall);
+                                    AECManager.UpdateOneWall(wall, false);
 
                                     // The wall is taken out of the view managers while its
                                     // geometry changes and then inserted again, so they hold its
                                     // new shape.
-                                    this.Document.ViewManRemove(wall);
+                                    this.Document.ViewManRemove(wall, false);
                                     wall.CutOutOpening(opening);
-                                    this.Document.ViewManInsert(wall);
+                                    this.Document.ViewManInsert(wall, false);
                                 }
                             }
                         }
@@ -701,10 +701,10 @@ namespace Brivelin.CyAEC.Elements
                         if (openingsFound)
                         {
                             // This wall is removed and inserted only once, around all of its cuts.
-                            this.Document.ViewManRemove(this);
+                            this.Document.ViewManRemove(this, false);
                             foreach (BaseOpening wallOpening in openingsToCheck)
                                 CutOutOpening(wallOpening);
-                            this.Document.ViewManInsert(this);
+                            this.Document.ViewManInsert(this, false);
                         }
                     }
                 }
@@ -745,7 +745,7 @@ namespace Brivelin.CyAEC.Elements
                         if (wallsToUpdate.Count > 0)
                         {
                             foreach (BaseWall wall in wallsToUpdate)
-                                AECManager.UpdateOneWall(wall);
+                                AECManager.UpdateOneWall(wall, false);
                         }
                     }
                 }
@@ -789,9 +789,9 @@ namespace Brivelin.CyAEC.Elements
 									// with both extra flags set to true.
 									AECManager.UpdateOneWall(wall, true, true);
 									
-									this.Document.ViewManRemove(wall);	
+									this.Document.ViewManRemove(wall, false);	
 									wall.CutOutOpening(opening);
-									this.Document.ViewManInsert(wall);
+									this.Document.ViewManInsert(wall, false);
 								}
 							}
 						}
@@ -824,10 +824,10 @@ namespace Brivelin.CyAEC.Elements
 
 						if (openingsFound)
 						{
-							this.Document.ViewManRemove(this);
+							this.Document.ViewManRemove(this, false);
                             foreach (BaseOpening wallOpening in openingsToCheck)
                                 CutOutOpening(wallOpening);
-							this.Document.ViewManInsert(this);
+							this.Document.ViewManInsert(this, false);
 						}
 					}
 				}
@@ -851,11 +851,11 @@ namespace Brivelin.CyAEC.Elements
 				if (eventArgs.Description == BaseObjectEventDescription.ElementModify)
 				{
 					if (eventArgs.Sender is BaseDormer)
-						AECManager.ChangeElement(this);
+						AECManager.ChangeElement(this, false);
 				}
 				return;
 			}
-			BaseObject sender = eventArgs.Sender as BaseObject;
+			AECElement sender = eventArgs.Sender as AECElement;
 			if(	(sender != null) && (this == sender.Parent))
 			{
 				// Creating a child never triggers a rebuild. The rebuild happens when the child is
@@ -874,7 +874,7 @@ namespace Brivelin.CyAEC.Elements
 						// reactive, so it cannot start this rebuild again and loop.
 						if (!eventArgs.Reactive)
 						{
-							this.Document.ViewManRemove(this);
+							this.Document.ViewManRemove(this, false);
 
 							// The wall is rebuilt in this order: update the child, rebuild the
 							// solid, then refresh the sides. The wall stays out of the view
@@ -884,7 +884,7 @@ namespace Brivelin.CyAEC.Elements
 							ConstructSolidGeometry();
 							
 							RefreshWallSides();
-							this.Document.ViewManInsert(this);
+							this.Document.ViewManInsert(this, false);
 						
 							base.FireBaseObjectModifiedEvent(BaseObjectEventDescription.ElementModify, eventArgs.Sender, true);
 						}
@@ -901,7 +901,7 @@ namespace Brivelin.CyAEC.Elements
 								// The flag is cleared before ChangeElement runs, so the change
 								// that follows starts from an unchanged state.
 								geometryChanged = false;
-								AECManager.ChangeElement(this);
+								AECManager.ChangeElement(this, false);
 							}
 						}
 						break;

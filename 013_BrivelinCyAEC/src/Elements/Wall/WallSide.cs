@@ -180,7 +180,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			segments.Clear();
 			// The segment list is reset to one full-length segment, using the owner's lateral
 			// material and the first paneling thickness; the owner must not be null.
-			int result = segments.Add(new WallSegment(this, p1, p2, owner.LateralMatID, owner.Props.PanelingThickness[0]));			
+			int result = segments.Add(new WallSegment(this, p1, p2, owner.LateralMatID, (double)owner.Props.PanelingThickness[0]));			
 		}
 		#endregion PRIVATE METHODS
 	}
