@@ -26,6 +26,14 @@ namespace Brivelin.CyAEC.Collections
 
 		#region Init
 		/// <summary>
+		/// Sets the owning layout again after deserialization (the owner is not serialized).
+		/// </summary>
+		public void OnDeserialization(BaseLayoutProperties parentLayout)
+		{
+			tb = parentLayout;
+		}
+
+		/// <summary>
 		/// Shared by every constructor and by GM. Data is passed in so that a read-only view can
 		/// reuse the storage of another list.
 		/// </summary>

@@ -7,6 +7,7 @@ using Brivelin.CyCore.Serialization;
 using Brivelin.CyCore.Editing.AssignProperties;
 using Brivelin.CyCore.Quantities;
 using Brivelin.CyMath;
+using static Brivelin.CyMath.Geo2D.Intersection2;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;

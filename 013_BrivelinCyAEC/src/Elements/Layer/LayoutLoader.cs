@@ -114,7 +114,7 @@ namespace Brivelin.CyAEC.Elements.Layer
             else if(chunk.ChunkID == BrivelinChunkIDs.CYG_CHUNK_ID_MATERIAL)
             {
               MaterialMap mm = new MaterialMap();
-              mm.Material = Brivelin.MeltaBex.Files.CygFile.DecodeMaterialChunk(chunk, ref mm.transformGuid, ref mm.baseTextureGuid, ref mm.normalMapGuid, ref mm.stringEntryGuid, true);
+              mm.Material = Brivelin.MeltaBex.Files.CygFile.DecodeMaterialChunk(chunk, out mm.transformGuid, out mm.baseTextureGuid, out mm.normalMapGuid, out mm.stringEntryGuid, true);
               helper.Materials.Add(mm);
             }
             else if(chunk.ChunkID == BrivelinChunkIDs.CYG_CHUNK_ID_TEXTURE)

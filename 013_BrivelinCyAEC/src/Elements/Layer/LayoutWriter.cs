@@ -9,6 +9,7 @@ using Brivelin.PrilaZo.Serialization;
 using Brivelin.PrilaZo.Globalization;
 
 using Brivelin.CyMath;
+using Brivelin.CyAEC.Collections;
 using Brivelin.MeltaBex.Files;
 using Brivelin.MeltaBex.Public;
 using Brivelin.MeltaBex.Collections;
@@ -96,7 +97,7 @@ namespace Brivelin.CyAEC.Elements.Layer
 
           // set the context up (needed to serialize correctly)
           SerializationContext context =
-            Util.DefaultFormatter.Context.Context as SerializationContext;
+            Brivelin.PrilaZo.Serialization.Util.DefaultFormatter.Context.Context as SerializationContext;
 
           if(context != null)
           {
@@ -200,7 +201,7 @@ namespace Brivelin.CyAEC.Elements.Layer
         BinaryWriter writer = chunk.OpenWrite();
 
         MemoryStream serialStream = new MemoryStream();
-        Util.DefaultFormatter.Serialize(serialStream, props);
+        Brivelin.PrilaZo.Serialization.Util.DefaultFormatter.Serialize(serialStream, props);
 
         writer.Write((int)(serialStream.Length));
         writer.Write(serialStream.GetBuffer(), 0, (int)serialStream.Length);

@@ -368,7 +368,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 									selected = true;
 								}
 								
-								return ((BObject)seg.Reference).Props.ObjectName;
+								return ((BRoom)seg.Reference).Props.ObjectName;
 							}
 						}
 					}
@@ -387,7 +387,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 									}
 								}
 								
-								return ((BObject)seg.Reference).Props.ObjectName;
+								return ((BRoom)seg.Reference).Props.ObjectName;
 							}
 						}
 					}

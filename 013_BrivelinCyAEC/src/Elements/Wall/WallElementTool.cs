@@ -270,7 +270,7 @@ namespace Brivelin.CyAEC.Elements.Wall {
     /// </summary>
     private void InitArrowCursorObject() {
       // The cursor model is loaded from the Resources folder beside the executable.
-      string filename = Application.StartupPath + @"\Resources\Cursors\ArrowCursorPlatform.nwc";
+      string filename = System.Windows.Forms.Application.StartupPath + @"\Resources\Cursors\ArrowCursorPlatform.nwc";
       if (File.Exists(filename)) {
         try {
           this.arrowObject = SceneManager.LoadSceneNode(filename);

@@ -393,7 +393,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                     // t receives the point's projection parameter along the line, with 0 at p1 and
                     // 1 at p2.
-                    line.OnLineSegment(point, float.Epsilon, ref t); // project our point "point" onto the target line
+                    line.OnLineSegment(point, float.Epsilon, out t); // project our point "point" onto the target line
                     if ((t < lowerBoundary) ||
                         (t > upperBoundary))
                     {
