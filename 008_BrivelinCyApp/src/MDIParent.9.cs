@@ -7,22 +7,11 @@ using System.Windows.Forms;
 using System.IO;
 using Brivelin.CyCore;
 using Brivelin.CyCore.PlugIn;
-using Brivelin.CyCore.CyCatalog.UI.Graph;
-using Brivelin.CyCore.CyCatalog.UI;
-using Brivelin.CyCore.CyCatalog;
-using Brivelin.CyCore.CyCatalog.Component;
-using Brivelin.CyCore.CyCatalog.UI.Graph.Dialogs;
-using Brivelin.CyCore.CyCatalog.UI.Dialogs;
-using Brivelin.Math;
-using Brivelin.CyCore.MeltaBexUI;
 using Brivelin.PrilaZo;
-using Brivelin.MeltaBex.MeltaBexUI;
 using Brivelin.CyCore.Settings;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinToolbars;
-using Brivelin.CyAEC.CyAecAdapter;
 using Infragistics.Win.UltraWinStatusBar;
-using Brivelin.mBAS.CyDMAPIAdapter;
 using Appearance = Infragistics.Win.Appearance;
 using Application = Brivelin.CyCore.Application;
 
@@ -302,15 +291,15 @@ namespace Brivelin.CyApp
 
                 // A tool type other than STATE, BUTTON or MENU adds nothing. The key is the ToolID
                 // text, so two descriptors with the same ID share one tool.
-                if (toolDescriptor.ToolType == ToolsData.TypeOfTool.STATE)
+                if (toolDescriptor.ToolType == ToolsData.TypeOfTool.CheckButton)
                 {
                     newTool = new StateButtonTool(toolDescriptor.ToolID.ToString());
                 }
-                else if (toolDescriptor.ToolType == ToolsData.TypeOfTool.BUTTON)
+                else if (toolDescriptor.ToolType == ToolsData.TypeOfTool.PushButton)
                 {
                     newTool = new ButtonTool(toolDescriptor.ToolID.ToString());
                 }
-                else if (toolDescriptor.ToolType == ToolsData.TypeOfTool.MENU)
+                else if (toolDescriptor.ToolType == ToolsData.TypeOfTool.PopupButton)
                 {
                     newTool = new PopupMenuTool(toolDescriptor.ToolID.ToString());
                 }

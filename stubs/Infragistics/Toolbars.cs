@@ -54,13 +54,13 @@ namespace Infragistics.Win.UltraWinToolbars
         public RibbonToolSize PreferredSizeOnRibbon { get; set; }
         public RibbonToolSize MaximumSizeOnRibbon { get; set; }
         public string Caption { get; set; }
-        public bool Visible { get; set; } = true;
+        public DefaultableBoolean Visible { get; set; }
         public int Width { get; set; }
     }
 
     /// <summary>A tool. Placings of a tool carry its key; their shared properties are those of the tool of that key
     /// in the manager's Tools.</summary>
-    public class ToolBase
+    public partial class ToolBase
     {
         private readonly SharedProps own = new SharedProps();
         internal UltraToolbarsManager Manager;
@@ -87,7 +87,7 @@ namespace Infragistics.Win.UltraWinToolbars
         public ButtonTool(string key) : base(key) { }
     }
 
-    public class StateButtonTool : ButtonTool
+    public partial class StateButtonTool : ButtonTool
     {
         public StateButtonTool(string key) : base(key) { }
         public StateButtonTool(string key, string optionSetKey) : base(key) { OptionSetKey = optionSetKey; }
@@ -133,29 +133,20 @@ namespace Infragistics.Win.UltraWinToolbars
         public Control Control { get; set; }
     }
 
-    /// <summary>A drop-down list of the items of its value list; choosing one raises the manager's ToolValueChanged.</summary>
-    public class ComboBoxTool : ToolBase
-    {
-        public ComboBoxTool(string key) : base(key) { }
-        public Infragistics.Win.ValueList ValueList { get; set; } = new Infragistics.Win.ValueList();
-        public int MaxLength { get; set; }
-        public object SelectedItem { get; set; }
-    }
-
-    public class PopupMenuTool : ToolBase
+    public partial class PopupMenuTool : ToolBase
     {
         public PopupMenuTool(string key) : base(key) { Tools = new ToolsCollection(() => Manager); }
         public ToolsCollection Tools { get; }
     }
 
     /// <summary>Tools by index or key.</summary>
-    public class ToolsCollection : List<ToolBase>
+    public partial class ToolsCollection : ToolsCollectionBase
     {
         private readonly Func<UltraToolbarsManager> manager;
         public ToolsCollection(Func<UltraToolbarsManager> manager) { this.manager = manager; }
         public ToolBase this[string key] { get { return Find(t => t.Key == key); } }
-        public new void Add(ToolBase tool) { tool.Manager = tool.Manager ?? manager(); base.Add(tool); manager()?.RequestRefresh(); }
-        public void AddTool(string key) { var m = manager(); var root = m?.Tools[key]; if (root != null) Add(root); }
+        public new int Add(ToolBase tool) { tool.Manager = tool.Manager ?? manager(); base.Add(tool); manager()?.RequestRefresh(); return Count - 1; }
+        public ToolBase AddTool(string key) { var m = manager(); var root = m?.Tools[key]; if (root != null) Add(root); return root; }
         public new void AddRange(IEnumerable<ToolBase> tools) { foreach (var t in tools) Add(t); }
         public bool Exists(string key) { return this[key] != null; }
     }
@@ -246,7 +237,7 @@ namespace Infragistics.Win.UltraWinToolbars
     }
 
     /// <summary>A classic toolbar: its tools in a row, placed by docked row and column.</summary>
-    public class UltraToolbar
+    public partial class UltraToolbar : UltraToolbarBase
     {
         private bool visible = true;
         internal UltraToolbarsManager Manager;
@@ -257,9 +248,8 @@ namespace Infragistics.Win.UltraWinToolbars
         public int DockedRow { get; set; }
         public bool IsMainMenuBar { get; set; }
         public bool Visible { get { return visible; } set { visible = value; Manager?.RequestRefresh(); } }
-        public ToolsCollection Tools { get; }
+        public override ToolsCollection Tools { get; }
         public ToolsCollection NonInheritedTools { get { return Tools; } }
-        public DockedPosition DockedPosition { get; set; }
         public ToolbarSettings Settings { get; } = new ToolbarSettings();
     }
 
@@ -290,25 +280,18 @@ namespace Infragistics.Win.UltraWinToolbars
     }
     public delegate void ToolClickEventHandler(object sender, ToolClickEventArgs e);
 
-    public class ToolEventArgs : EventArgs
-    {
-        public ToolEventArgs(ToolBase tool) { Tool = tool; }
-        public ToolBase Tool { get; }
-    }
-    public delegate void ToolEventHandler(object sender, ToolEventArgs e);
-
     /// <summary>Holds the tools and the ribbon; the dock area of the top edge shows them.</summary>
-    public class UltraToolbarsManager : Component, ISupportInitialize
+    public partial class UltraToolbarsManager : Component, ISupportInitialize
     {
         private readonly List<UltraToolbarsDockArea> areas = new List<UltraToolbarsDockArea>();
-        public UltraToolbarsManager() { Tools = new ToolsCollection(() => this); Ribbon = new Ribbon(this); Toolbars = new ToolbarsCollection { Manager = this }; }
+        public UltraToolbarsManager() { Tools = new RootToolsCollection(() => this); Ribbon = new Ribbon(this); Toolbars = new ToolbarsCollection { Manager = this }; }
         public ToolbarsCollection Toolbars { get; }
         public ToolbarSettings ToolbarSettings { get; } = new ToolbarSettings();
         public DefaultableBoolean AlwaysShowMenusExpanded { get; set; }
         public RuntimeCustomizationOptions RuntimeCustomizationOptions { get; set; }
         public bool ShowQuickCustomizeButton { get; set; }
         public UltraToolbarsManager(IContainer container) : this() { container?.Add(this); }
-        public ToolsCollection Tools { get; }
+        public RootToolsCollection Tools { get; }
         public Ribbon Ribbon { get; }
         public ContainerControl DockWithinContainer { get; set; }
         public Type DockWithinContainerBaseType { get; set; }
@@ -330,19 +313,19 @@ namespace Infragistics.Win.UltraWinToolbars
         private bool visible = true;
         public bool Visible { get { return visible; } set { visible = value; RequestRefresh(); } }
         public event ToolClickEventHandler ToolClick;
-        public event ToolEventHandler ToolValueChanged;
-        internal void OnToolValueChanged(ToolBase tool) { ToolValueChanged?.Invoke(this, new ToolEventArgs(tool)); }
 
         public void BeginInit() { }
         public void EndInit() { RequestRefresh(); }
 
         internal void Attach(UltraToolbarsDockArea area) { if (!areas.Contains(area)) areas.Add(area); RequestRefresh(); }
 
-        internal void RequestRefresh() { foreach (var a in areas) a.RequestRefresh(); }
+        internal void RequestRefresh() { if (updating > 0) return; foreach (var a in areas) a.RequestRefresh(); }
 
         internal void OnToolClick(ToolBase tool)
         {
-            ToolClick?.Invoke(this, new ToolClickEventArgs(Tools[tool.Key] ?? tool, null));
+            if (!EventManager.IsEnabled(ToolbarEventIds.ToolClick)) return;
+            ActiveTool = Tools[tool.Key] ?? tool;
+            ToolClick?.Invoke(this, new ToolClickEventArgs(ActiveTool, null));
         }
     }
 
@@ -464,7 +447,7 @@ namespace Infragistics.Win.UltraWinToolbars
                 foreach (var t in bar.Tools)
                 {
                     var shared = SharedOf(t);
-                    if (!shared.Visible || !t.InstanceProps.Visible) continue;
+                    if (!shared.Visible || t.InstanceProps.Visible == DefaultableBoolean.False) continue;
                     if (t.InstanceProps.IsFirstInGroup && strip.Items.Count > 0 && !(strip.Items[strip.Items.Count - 1] is ToolStripSeparator))
                         strip.Items.Add(new ToolStripSeparator());
                     strip.Items.Add(BuildItem(t, shared));
@@ -489,19 +472,27 @@ namespace Infragistics.Win.UltraWinToolbars
             }
             var image = ImageOf(shared, false) ?? shared.AppearancesSmall.AppearanceOnToolbar?.GetImage(manager.ImageListSmall);
             bool imageOnly = image != null && (shared.DisplayStyle == ToolDisplayStyle.Default || shared.DisplayStyle == ToolDisplayStyle.ImageOnlyOnToolbars);
+            if (root is PopupMenuTool popup)
+            {
+                var drop = new ToolStripDropDownButton(shared.Caption, image) { Enabled = shared.Enabled, ToolTipText = shared.ToolTipText ?? shared.Caption,
+                    DisplayStyle = imageOnly ? ToolStripItemDisplayStyle.Image : ToolStripItemDisplayStyle.ImageAndText };
+                AddMenuItems(drop.DropDownItems, popup.Tools);
+                return drop;
+            }
+            if (root is PopupControlContainerTool holder)
+            {
+                var drop = new ToolStripSplitButton(shared.Caption, image) { Enabled = shared.Enabled, ToolTipText = shared.ToolTipText ?? shared.Caption,
+                    DisplayStyle = imageOnly ? ToolStripItemDisplayStyle.Image : ToolStripItemDisplayStyle.ImageAndText };
+                if (holder.Control != null) drop.DropDownItems.Add(new ToolStripControlHost(holder.Control) { AutoSize = false, Size = holder.Control.Size });
+                holder.DropDown = drop;
+                drop.ButtonClick += (s, e) => manager.OnToolClick(root);
+                return drop;
+            }
             if (root is ComboBoxTool combo)
             {
-                var box = new ToolStripComboBox { DropDownStyle = ComboBoxStyle.DropDownList, ToolTipText = shared.ToolTipText };
-                if (shared.Width > 0) box.Size = new Size(shared.Width, box.Height);
-                var items = new List<Infragistics.Win.ValueListItem>(combo.ValueList.ValueListItems);
-                if (combo.ValueList.SortStyle != Infragistics.Win.ValueListSortStyle.None)
-                {
-                    items.Sort((a, b) => string.Compare(a.ToString(), b.ToString(), StringComparison.CurrentCulture));
-                    if (combo.ValueList.SortStyle == Infragistics.Win.ValueListSortStyle.Descending) items.Reverse();
-                }
-                foreach (var i in items) box.Items.Add(i);
-                if (combo.SelectedItem != null) box.SelectedItem = combo.SelectedItem;
-                box.SelectedIndexChanged += (s, e) => { combo.SelectedItem = box.SelectedItem; manager.OnToolValueChanged(combo); };
+                var box = new ToolStripComboBox { ToolTipText = shared.ToolTipText ?? shared.Caption, Enabled = shared.Enabled, DropDownStyle = ComboBoxStyle.DropDownList };
+                if (combo.ValueList != null) foreach (var item in combo.ValueList.ValueListItems) box.Items.Add(item);
+                box.SelectedIndexChanged += (s, e) => { if (combo.ValueList != null) combo.ValueList.SelectedIndex = box.SelectedIndex; manager.OnToolValueChanged(root); };
                 return box;
             }
             if (root is LabelTool)
@@ -515,7 +506,7 @@ namespace Infragistics.Win.UltraWinToolbars
                 Enabled = shared.Enabled,
                 Checked = root.Checked
             };
-            button.Click += (s, e) => manager.OnToolClick(root);
+            button.Click += (s, e) => { if (root is StateButtonTool) root.Checked = !root.Checked; manager.OnToolClick(root); };
             return button;
         }
 
@@ -531,10 +522,22 @@ namespace Infragistics.Win.UltraWinToolbars
             foreach (var t in tools)
             {
                 var shared = SharedOf(t);
-                if (!shared.Visible) continue;
-                var item = new ToolStripMenuItem(shared.Caption, ImageOf(shared, false)) { Enabled = shared.Enabled };
-                if (t is PopupMenuTool popup) AddMenuItems(item.DropDownItems, RootOf(popup).Tools);
-                else { var tool = t; item.Click += (s, e) => manager.OnToolClick(tool); }
+                if (!shared.Visible || t.InstanceProps.Visible == DefaultableBoolean.False) continue;
+                var root = manager.Tools[t.Key] ?? t;
+                if (root is ListTool list)
+                {
+                    foreach (var entry in list.ListToolItems)
+                    {
+                        var listEntry = entry;
+                        var entryItem = new ToolStripMenuItem(entry.Text ?? entry.Key) { Enabled = shared.Enabled };
+                        entryItem.Click += (s, e) => { list.SelectedItem = listEntry; manager.OnToolClick(root); };
+                        items.Add(entryItem);
+                    }
+                    continue;
+                }
+                var item = new ToolStripMenuItem(shared.Caption, ImageOf(shared, false)) { Enabled = shared.Enabled, Checked = root.Checked };
+                if (root is PopupMenuTool popup) AddMenuItems(item.DropDownItems, popup.Tools);
+                else { var tool = root; item.Click += (s, e) => { if (tool is StateButtonTool) tool.Checked = !tool.Checked; manager.OnToolClick(tool); }; }
                 items.Add(item);
             }
         }

@@ -9,6 +9,7 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 	using Brivelin.PrilaZo.Configuration;
 	using Brivelin.PrilaZo.Collections;
 	using Brivelin.PrilaZo.Serialization;
+	using Util = Brivelin.PrilaZo.Serialization.Util;
 	using Brivelin.CyCore;
 	using Brivelin.CyGUI.Base;
 	using Brivelin.CyGUI.Drawing;
