@@ -174,6 +174,19 @@ namespace Brivelin.CyAEC
         public const string ClassOption = "ClassOption";
         public const string NameOption = "NameOption";
         public const string DescriptionOption = "DescriptionOption";
+        // the layouts' default options (a layer's options carry its index in front, as prefix-indexed
+        // config names do) and the default material keys of the layouts' element types
+        public const string ConfigOption_DefaultPresetFile = "ConfigOption_DefaultPresetFile";
+        public const string ConfigOption_DefaultLayerLoadBearingName = "{0}{1}ConfigOption_DefaultLayerLoadBearingName";
+        public const string ConfigOption_DefaultLayerNameName = "{0}{1}ConfigOption_DefaultLayerNameName";
+        public const string ConfigOption_DefaultLayerWidthName = "{0}{1}ConfigOption_DefaultLayerWidthName";
+        public const string DefaultMaterialDirectory = "DefaultMaterialDirectory";
+        public const string DefaultLayerMaterialDirectory = "DefaultLayerMaterialDirectory";
+        public const string DefaultWallMaterialDirectory = "DefaultWallMaterialDirectory";
+        public const string DefaultCeilingMaterialDirectory = "DefaultCeilingMaterialDirectory";
+        public const string DefaultFloorMaterialTop1Directory = "DefaultFloorMaterialTop1Directory";
+        public const string DefaultFloorMaterialTop2Directory = "DefaultFloorMaterialTop2Directory";
+        public const string DefaultInternalCladdingMaterialDirectory = "DefaultInternalCladdingMaterialDirectory";
 
         public static readonly int wallDrawingPriority = 9;
         public static readonly int ceilingDrawingPriority = 11;

@@ -4,6 +4,7 @@ using Brivelin.CyCore;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
+using Brivelin.MeltaBex.Public;
 
 namespace Brivelin.CyAEC.Elements
 {
@@ -20,6 +21,36 @@ namespace Brivelin.CyAEC.Elements
         private void InsertAnchorPoints(ViewMan2D viewMan, Poly2List cutOuts) { WriteAnchorPoints(); }
         private Poly2 YL(int layerIndex, Vector2 start, Vector2 end, WallFaceLocation location) { return GetLayerContour(layerIndex, start, end, location); }
         private void YL() { WriteMeasureIntersectionLines(); }
+        private bool YL(WallSegment segment, Poly2List cutOuts) { return OverlapsAnyEdge(segment, cutOuts); }
+        private void ApplyVisuMaterial(IMaterial visuMaterial, bool copyValues, int matID, Transform3D transform) { ReplaceMaterialVisual(visuMaterial, copyValues, matID, transform); }
+
+        /// <summary>An opening takes its depth and height from the wall it sits in.</summary>
+        private void SetOpeningLocation(BaseOpening opening)
+        {
+            if (opening != null)
+                opening.OnParentChanged();
+        }
+
+        private void YL(BaseOpening opening) { SetOpeningLocation(opening); }
+
+        /// <summary>
+        /// Takes an opening out of the wall: it leaves the wall's openings, the wall's solids are
+        /// built again without its cut and, if asked, the rooms are updated.
+        /// </summary>
+        private void RemoveOpeningFromWall(IAECElement child, bool rebuild, bool updateRooms)
+        {
+            BaseOpening opening = child as BaseOpening;
+            if (opening != null && Openings.Contains(opening))
+                RemoveOpening(opening);
+            if (rebuild)
+                ConstructSolidGeometry();
+            if (updateRooms)
+                AECManager.UpdateRooms(this);
+        }
+
+        /// <summary>Joins the beginning (left) or the end (right) again with the walls recorded there.</summary>
+        private bool IntersectLeftWall() { return WallIntersector.IntersectEnd(this, IntersectionLocation.Beginning); }
+        private bool IntersectRightWall() { return WallIntersector.IntersectEnd(this, IntersectionLocation.End); }
 
         /// <summary>The layers and the marker of the input side.</summary>
         private void InsertAdditional2DRep(ViewMan2D viewMan)

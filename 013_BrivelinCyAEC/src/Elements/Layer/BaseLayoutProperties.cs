@@ -754,6 +754,31 @@ namespace Brivelin.CyAEC.Elements.Layer
 		}
 
 		/// <summary>
+		/// A preview of the layer build-up: a band a layer across the image, as high as its share
+		/// of the thickness, in its material's fill colour, with a line between the layers.
+		/// </summary>
+		public System.Drawing.Image CreatePreviewImage(int width, int height)
+		{
+			System.Drawing.Bitmap image = new System.Drawing.Bitmap(Math.Max(1, width), Math.Max(1, height));
+			using (System.Drawing.Graphics g = System.Drawing.Graphics.FromImage(image))
+			{
+				g.Clear(System.Drawing.Color.White);
+				double total = Thickness;
+				float y = 0;
+				for (int i = 0; i < _layers.Count && total > 0; i++)
+				{
+					float h = (float)(_layers[i].Width / total * image.Height);
+					AECMaterial mat = i < Materials.Count ? Materials[i] as AECMaterial : null;
+					using (System.Drawing.SolidBrush brush = new System.Drawing.SolidBrush(mat != null ? mat.FillStyle.FillColor : System.Drawing.Color.LightGray))
+						g.FillRectangle(brush, 0, y, image.Width, h);
+					g.DrawLine(System.Drawing.Pens.Black, 0, y, image.Width, y);
+					y += h;
+				}
+			}
+			return image;
+		}
+
+		/// <summary>
 		/// Gets the total thickness of the wall layout.
 		/// </summary>
 		public double Thickness

@@ -93,6 +93,18 @@ namespace Brivelin.CyAEC.Elements.Wall
 			return true;
 		}
 
+		/// <summary>Joins the wall again at one end with the walls recorded there; false when none is.</summary>
+		internal static bool IntersectEnd(BaseWall wall, IntersectionLocation location)
+		{
+			foreach (IntersectionWall record in wall.intersectedWalls)
+				if (record.Location == location)
+				{
+					P(wall, location, new BaseObjectCollList());
+					return true;
+				}
+			return false;
+		}
+
 		private static void UpdateIntersection(BaseWall wall, IntersectionLocation location) { P(wall, location, new BaseObjectCollList()); }
 		internal static void UpdateIntersection(BaseWall wall, BaseWall other, IntersectionLocation location, bool propagate) { L(other, wall, location); }
 		private static void DetermineIntersectionLocation(BaseWall wall, IntersectionLocation location, bool block) { AdjustWall(wall, location, block); }
