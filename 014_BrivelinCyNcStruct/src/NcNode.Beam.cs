@@ -131,6 +131,43 @@ namespace Brivelin.CyNcStruct
             return null;
         }
 
+        /// <summary>
+        /// Hängt eine Kopie des Vorlageknotens an, so dass seine Globalmatrix matrix ist.
+        /// </summary>
+        public NcNode PlaceTemplateNode(bool withBeams, NcNode template, Matrix34 matrix)
+        {
+            if (template == null || matrix == null) return null;
+            NcNode copy = this.InsertBough(template);
+            if (copy == null) return null;
+            Matrix34 parent = this.ComputeGlobalMatrix();
+            copy.Movements.Add(new NcMovementMatrix(parent == null ? matrix : matrix * Matrix34.Invert(parent)));
+            copy.mMatrix = null;
+            return copy;
+        }
+
+        /// <summary>
+        /// Hängt eine Kopie des Vorlageknotens längs ray an (x der Vorlage auf ray, um angle um x gedreht).
+        /// </summary>
+        public NcNode PlaceTemplateNode(bool withBeams, NcNode template, RayXYZ ray, double angle)
+        {
+            if (ray == null || ray.Dir.Length < 1e-9) return null;
+            return PlaceTemplateNode(withBeams, template, Matrix34.RotationX(angle) * Matrix34.FromTwoPoints(ray.Org, ray.End));
+        }
+
+        /// <summary>
+        /// Sägt den Balken an plane ab (was auf der dem Balken abgewandten Seite liegt), die Ebene um
+        /// offset nach außen verschoben; point ist das Balkenende dort.
+        /// </summary>
+        public bool BeamTrimOnPlane(Vector3 point, PlanePN plane, double offset)
+        {
+            double l, w, h;
+            Matrix34 box;
+            if (plane == null || !GetBeamBox(true, out l, out w, out h, out box)) return false;
+            Vector3 normal = plane.Normal;
+            if (Vector3.DotProduct(box.Origin - plane.Point, normal) > 0.0) normal = normal * -1.0;
+            return Brivelin.CyNcStruct.CAM.CncSaws.CNC_PlaceSaw(this, plane.Point + normal, new PlanePN(plane.Point, normal), null, offset) != null;
+        }
+
         /// <returns>Mitte des Querschnitts, von der Achse aus gesehen.</returns>
         private static Vector3 PostureOffset(eAxisPosture posture, double width, double height)
         {
@@ -141,6 +178,8 @@ namespace Brivelin.CyNcStruct
                 case eAxisPosture.XL: return new Vector3(0.0, 0.0, 0.5 * height);
                 case eAxisPosture.eZPos: return new Vector3(0.0, 0.5 * width, -0.5 * height);
                 case eAxisPosture.eZNeg: return new Vector3(0.0, -0.5 * width, -0.5 * height);
+                case eAxisPosture.WYPosUpBinde: return new Vector3(0.0, 0.5 * width, 0.5 * height);
+                case eAxisPosture.WYNegUpBinde: return new Vector3(0.0, -0.5 * width, 0.5 * height);
                 default: return new Vector3(0.0, 0.0, 0.0);
             }
         }

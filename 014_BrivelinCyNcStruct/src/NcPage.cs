@@ -20,6 +20,8 @@ namespace Brivelin.CyNcStruct
         public double sizeY;
         public double sizeZ;
         public object Tag;
+        /// <summary>Der Balkenknoten der Seite.</summary>
+        public NcNode Parent;
 
         public NcPage(NcNode node, eRefPageTyp typ)
             : this(node, typ, true)
@@ -35,6 +37,7 @@ namespace Brivelin.CyNcStruct
             {
                 throw new BaseArgumentException(StringTable.Get(739));
             }
+            Parent = node;
             Vector3 x, y, z, org;
             switch (typ)
             {

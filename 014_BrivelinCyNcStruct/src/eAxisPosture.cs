@@ -25,6 +25,14 @@ namespace Brivelin.CyNcStruct
         /// <summary>Die Achse liegt mittig auf der Unterseite (Bretter, die auf ihr liegen).</summary>
         XL = 6,
         /// <summary>Die Achse liegt in der Mitte des Querschnitts.</summary>
-        eInTrivial = 7
+        eInTrivial = 7,
+        /// <summary>Stehend: die Achse auf der Unterkante der -y-Seite, der Balken auf +y daneben.</summary>
+        WYPosUpBinde = 8,
+        /// <summary>Stehend: die Achse auf der Unterkante der +y-Seite, der Balken auf -y daneben.</summary>
+        WYNegUpBinde = 9,
+        /// <summary>Stehend: die Achse mittig auf der Unterseite.</summary>
+        WZPosUpBinde = XL,
+        /// <summary>Die Achse liegt in der Mitte des Querschnitts.</summary>
+        At_offset_global_axisYZ = eCenter
     }
 }

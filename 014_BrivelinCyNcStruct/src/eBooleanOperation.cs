@@ -24,6 +24,10 @@ namespace Brivelin.CyNcStruct
         /// Eigenständiger Knoten: sein Solid wird nicht mit dem Vater verknüpft.
         /// </summary>
         eAddNode = 3,
-        eXOR = 4
+        eXOR = 4,
+        /// <summary>
+        /// Ausgefräst: eine Differenz.
+        /// </summary>
+        Ausgefraest = eDifference
     }
 }

@@ -801,8 +801,8 @@ namespace Brivelin.CyAEC.Elements
         {
             if (ComputeRoof())
             {
-                RoofTreeBuilder rcb = new RoofTreeBuilder(this);
-                var tree = rcb.CreateTree();
+                A.UJ rcb = new A.UJ(this);
+                var tree = rcb.L();
                 // A tree is returned only when it produces solids; otherwise the result is null.
                 if ( tree != null )
                     if (tree.CreateSolids(null) != null)

@@ -14,6 +14,11 @@ namespace Brivelin.CyNcStruct.CAM
     /// </summary>
     public class CncSaws
     {
+        public static NcNode CNC_PlaceSaw(NcNode node, Vector3 point, PlanePN plane)
+        {
+            return CNC_PlaceSaw(node, point, plane, null, 0.0, false);
+        }
+
         public static NcNode CNC_PlaceSaw(NcNode node, Vector3 point, PlanePN plane1, PlanePN plane2)
         {
             return CNC_PlaceSaw(node, point, plane1, plane2, 0.0, false);

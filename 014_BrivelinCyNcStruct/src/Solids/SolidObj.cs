@@ -41,6 +41,15 @@ namespace Brivelin.CyNcStruct.Solids
       set { this.mTag = value; }
     }
 
+    /// <summary>
+    /// Der NC-Knoten, aus dem ein Solid des Baumes entstand (sein Tag ist dessen SolidObj); sonst null.
+    /// </summary>
+    public static NcNode GetNcNodeRef(Solid solid)
+    {
+      SolidObj obj = (solid == null) ? null : solid.Tag as SolidObj;
+      return (obj == null) ? null : obj.mNcRef as NcNode;
+    }
+
     #region Constructor
 
     public SolidObj(Matrix34 matrix, NcBaseSolid ncRef, Solid solid, object tag)

@@ -439,8 +439,8 @@ namespace Brivelin.CyAEC.Elements.Roof
 
             if (this.ComputeRoof())
             {
-                var Ncroof = new RoofStructure(this);
-                NcTree nctree = Ncroof.CreateTree();
+                var Ncroof = new A.UJ(this);
+                NcTree nctree = Ncroof.L();
 
                 if (nctree != null)
                 {
@@ -481,8 +481,8 @@ namespace Brivelin.CyAEC.Elements.Roof
 
                 if (this.ComputeRoof())
                 {                    
-                    var Ncroof = new RoofStructure(this);
-                    NcTree nctree = Ncroof.CreateTree();
+                    var Ncroof = new A.UJ(this);
+                    NcTree nctree = Ncroof.L();
 
                     if (nctree != null)
                     {
@@ -2214,13 +2214,13 @@ namespace Brivelin.CyAEC.Elements.Roof
                 this.mSolidInvers = null;
             }
 
-            NcRoof roofCreator = new NcRoof(this);
+            A.RoofCladdingBuilder roofCreator = new A.RoofCladdingBuilder(this);
 
             if (this.mIsPreviewObject && this.RoofProps.ShowSchematically)
             {
                 #region ::: schematic roof only :::
 
-                bool ok = roofCreator.CreateSchematic();
+                bool ok = roofCreator.BuildRoofSurfaceSolids();
 
                 #endregion
             }
@@ -2232,10 +2232,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 
                     // Cladding is built only when Create3D succeeds and cladding details are
                     // enabled. A preview also needs ShowCladdingDetails.
-                    if (roofCreator.Create3D() && this.mWithCladdingDetails)
+                    if (roofCreator.BuildCladdingSolids() && this.mWithCladdingDetails)
                     {
                         NcTree claddingTree = new NcTree();
-                        roofCreator.CreateVerges(claddingTree.Root);
+                        roofCreator.BuildCladdingComponents(claddingTree.Root);
 
                         foreach (SolidObj so in claddingTree.CreateSolids(null))
                         {
@@ -2244,7 +2244,7 @@ namespace Brivelin.CyAEC.Elements.Roof
                             // the inverse of its node matrix as its texture matrix.
                             if (so.mNcRef != null && so.mNcRef.Typ == 10302)
                             {
-                                Solid newSolid = NcRoof.CreateRidgeTileSolid(
+                                Solid newSolid = A.RoofCladdingBuilder.RebuildTransformedSolid(
                                                     Matrix34.Invert(so.mMatrix),
                                                     so.mMatrix, 
                                                     so.mCySolid, 
@@ -2263,9 +2263,9 @@ namespace Brivelin.CyAEC.Elements.Roof
                             this.AddSolid (so.mCySolid);
                         }
 
-                        if (roofCreator.RidgeTileTree != null)
+                        if (roofCreator.CladdingTree != null)
                         {
-                            SolidObjCollection roofRidgeSolids = roofCreator.RidgeTileTree.CreateSolids (null);
+                            SolidObjCollection roofRidgeSolids = roofCreator.CladdingTree.CreateSolids (null);
                             if (roofRidgeSolids.Count > 0) 
                             {
                                 Solid rrSolid = new Solid ();
@@ -2315,9 +2315,9 @@ namespace Brivelin.CyAEC.Elements.Roof
                 {
                     if (!this.mIsPreviewObject || this.RoofProps.ShowRoofStructure)
                     {
-                        RoofStructure roofStructCreator = new RoofStructure(this);
+                        A.UJ roofStructCreator = new A.UJ(this);
 
-                        bool ok = roofStructCreator.CreateSchematic(solids);
+                        bool ok = roofStructCreator.L(solids);
                     }
                 }
 
