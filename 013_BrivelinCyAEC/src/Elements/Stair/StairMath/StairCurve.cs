@@ -6,7 +6,7 @@ using A;
 using GarmeZo;
 
 namespace Brivelin.CyAEC.Elements.Stair.StairMath {
-    public class StairCurve {
+    public partial class StairCurve {
         private double length;
         private double position;
         private double distance;

@@ -1480,8 +1480,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				for (int k = 1; k < curveBaseEleCollection.Count; k++)
 				{
 					A.MJ joint = null;
-					A.NR previous = curveBaseEleCollection[k - 1] as A.NR;
-					A.NR next = curveBaseEleCollection[k] as A.NR;
+					A.ArcStairCurve previous = curveBaseEleCollection[k - 1] as A.ArcStairCurve;
+					A.ArcStairCurve next = curveBaseEleCollection[k] as A.ArcStairCurve;
 					if (curve.P(previous, next, out joint))
 					{
 						joints.L(joint);
@@ -1490,7 +1490,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				if (curve.L(2 * segments.Count + 1))
 				{
 					int index = 0;
-					if (curve.L(mProps.AngleOnStarting, (A.NR)curveBaseEleCollection[0]))
+					if (curve.L(mProps.AngleOnStarting, (A.ArcStairCurve)curveBaseEleCollection[0]))
 					{
 						index++;
 					}
@@ -1529,7 +1529,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							index++;
 						}
 					}
-					if (curve.L(index, mProps.AngleOnEnd, curveBaseEleCollection[curveBaseEleCollection.Count - 1] as A.NR))
+					if (curve.L(index, mProps.AngleOnEnd, curveBaseEleCollection[curveBaseEleCollection.Count - 1] as A.ArcStairCurve))
 					{
 						index++;
 					}

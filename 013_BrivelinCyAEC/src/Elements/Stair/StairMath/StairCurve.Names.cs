@@ -1,0 +1,42 @@
+using Brivelin.CyMath;
+using Brivelin.CyMath.Geo2D;
+using A;
+
+namespace Brivelin.CyAEC.Elements.Stair.StairMath {
+    /// <summary>
+    /// The stair curve's members under the names its callers of another version use, each the
+    /// readable member of the same signature and job.
+    /// </summary>
+    public partial class StairCurve {
+        internal bool H(int iRows, double dLange, double dBreite) { return dAskAnzahlung(iRows, dLange, dBreite); }
+        internal StepPoint abz(int iRows) { return GetStep(iRows); }
+        internal double aby(int I) { return dGetElemDistance(I); }
+        internal bool P(int I) { return IsArc(I); }
+        internal bool T(int I) { return IsLine(I); }
+        internal bool M(int A, int B) { return dElemState(A, B); }
+        internal bool L(int iRows) { return SetNullSurfaces(iRows); }
+        internal bool L(int iRows, ref double pts) { return GetStartxNumber(iRows, ref pts); }
+        internal int L(double dDistance, ref Vector2 pts) { return GetPointsXY(dDistance, ref pts); }
+        internal int GetPoint(double dDistance, ref Vector2 pts) { return GetPointsXY(dDistance, ref pts); }
+        internal bool L(ref Vector2 pts) { return GetPointsXY(ref pts); }
+        internal int L(Vector2 p1, Vector2 p2, ref double dDist, ref Vector2 px, double dDistTol) { return GetEleBeiPos(p1, p2, ref dDist, ref px, dDistTol); }
+        internal int PointXOnLine(Vector2 p1, Vector2 p2, ref double dDist, ref Vector2 px, double dDistTol) { return GetEleBeiPos(p1, p2, ref dDist, ref px, dDistTol); }
+        internal bool L(int iStep, double dStart, double dStop, ref Vector2 T) { return GetPointEqualInterval(iStep, dStart, dStop, ref T); }
+        internal void L(double dStart, double dMove, double dOrientY, ref Vector2 dpos, ref Vector2 dorient, ref int iRows) { jaMoved(dStart, dMove, dOrientY, ref dpos, ref dorient, ref iRows); }
+        internal void CalcPointsAt(double dStart, double dMove, double dOrientY, bool bTop, ref Vector2 dpos, ref Vector2 dorient, ref int iRows) { jaMoved(dStart, dMove, dOrientY, bTop, ref dpos, ref dorient, ref iRows); }
+        internal bool L(int I, MJ SC1) { return dAskW(I, SC1); }
+        internal bool L(int iRows, double dRadius, MJ dw1, MJ dw2) { return dAskBogenRadius(iRows, dRadius, dw1, dw2); }
+        internal bool L(double dR, MJ dw1, MJ dw2) { return dAskWirkung(dR, dw1, dw2); }
+        internal bool aca(MJ dw1, MJ dw2) { return dAskWirkung(dw1, dw2); }
+        internal bool M(int iRows, MJ dw1, MJ dw2) { return dAskLWrechts(iRows, dw1, dw2); }
+        internal bool L(double dR, MJ a, out CurveBaseEle B) { return dAskE(dR, a, out B); }
+        internal bool M(double dR, MJ a, out CurveBaseEle B) { return dAskP(dR, a, out B); }
+        internal bool L(MJ dw1, MJ dw2, out CurveBaseEle B) { return dAskL(dw1, dw2, out B); }
+        internal bool P(ArcStairCurve wr1, ArcStairCurve wr2, out MJ dl1) { return dAskLW(wr1, wr2, out dl1); }
+        internal bool L(int iRows, double dHalb, ArcStairCurve pBo) { return SetBowCurve(iRows, dHalb, pBo); }
+        internal bool L(double dRadius, ArcStairCurve pArc) { return snackelt(dRadius, pArc); }
+        internal static bool L(PJ MDLList) { return ckMDL(MDLList); }
+        internal static Vector2 L(Line2 line1, Line2 line2, double parallel) { return IntersectLine(line1, line2, parallel); }
+        internal static Vector2 IntersectWithLine(Line2 line1, Line2 line2, double parallel) { return IntersectLine(line1, line2, parallel); }
+    }
+}
