@@ -20,7 +20,14 @@ namespace Brivelin.CyMath.Geo2D
 			InsideSubject,
 			/// <summary>The intersection lies within both lines (InsideBoth).</summary>
 			LinesIntersect = InsideBoth,
-			eIntersecting = InsideBoth
+			eIntersecting = InsideBoth,
+			/// <summary>No crossing (parallel or degenerate lines): None.</summary>
+			Parallel = None,
+			E = None,
+			No = None,
+			/// <summary>A crossing within both lines: InsideBoth.</summary>
+			B = InsideBoth,
+			IsSolution = InsideBoth
 		}
 
 		public Vector2 p1;

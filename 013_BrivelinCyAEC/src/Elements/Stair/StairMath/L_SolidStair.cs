@@ -54,9 +54,9 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				/// Solidelement erstellen
 				for (CurveBaseEle run = elem[0]; run != null; run = run.mNextElement)
 				{
-					if (run is XrElement)
+					if (run is A.LinearStairCurve)
 					{
-						XrElement	xr				= run as XrElement;
+						A.LinearStairCurve	xr				= run as A.LinearStairCurve;
 						SolidCollList sc			= (xr.mTag as StaircaseBase).CreateSolids();
 						if (sc != null)
 							sl.AddRange(sc);
@@ -66,7 +66,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				for (CurveBaseEle run = elem[0]; run != null; run = run.mNextElement)
 				{
 					// Ist es ein Podestelement
-					if (run is NrElement)
+					if (run is A.ArcStairCurve)
 					{
 						LandingElement arc			= run.Tag as LandingElement;
 						Poly2 ret2					= arc.GetPoly2(this);
@@ -110,7 +110,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							sl.Add(solid);
 
 							// suche nach der folgenden treppe
-							XrElement f							= run.mNextElement as XrElement;
+							A.LinearStairCurve f							= run.mNextElement as A.LinearStairCurve;
 							if (f != null)
 							{
 								SolidStaircase st			= f.Tag as SolidStaircase;
@@ -141,7 +141,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							}
 
 							// suche nach der letzten treppe im vorgaenger-arc
-							XrElement p							= run.mPrevElement as XrElement;
+							A.LinearStairCurve p							= run.mPrevElement as A.LinearStairCurve;
 							if (p != null)
 							{
 								SolidStaircase st				= p.Tag as SolidStaircase;

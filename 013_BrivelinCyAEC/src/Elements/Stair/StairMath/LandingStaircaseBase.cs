@@ -175,7 +175,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			for (CurveBaseEle run = this.CurveWalkingLine.Elements[0]; run != null; run = run.mNextElement)
 			{
 				// Ist es ein Podestelement im Bogen. (Verbindungsteil zwischen Treppen)
-				if (run is NrElement)
+				if (run is A.ArcStairCurve)
 				{
 					// Only connecting elements carry a landing in their tag, which Compute assigns
 					// before this method runs.
@@ -305,11 +305,11 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			for (CurveBaseEle run = elem[0]; run != null; run = run.mNextElement)
 			{
 				// Ist das aktuelle Element ein Element in Laufrichtung
-				if (run is XrElement)					
+				if (run is A.LinearStairCurve)					
 				{
-					XrElement arc			= run as XrElement;
-					NrElement prev			= arc.mPrevElement as NrElement;
-					NrElement next			= arc.mNextElement as NrElement;
+					A.LinearStairCurve arc			= run as A.LinearStairCurve;
+					A.ArcStairCurve prev			= arc.mPrevElement as A.ArcStairCurve;
+					A.ArcStairCurve next			= arc.mNextElement as A.ArcStairCurve;
 					int index					= elem.IndexOf(run);
 
 
@@ -388,7 +388,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			{
 				for (CurveBaseEle run = this.CurveWalkingLine.Elements[0]; run != null; run = run.mNextElement)
 				{
-					if (run is XrElement)
+					if (run is A.LinearStairCurve)
 					{
 						// A middle flight that is too short, or that is marked even by Compute, is
 						// removed; the landing before it is stretched to the end of the next
@@ -468,7 +468,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					// walking line elements.
 					foreach (CurveBaseEle next in mid.Elements)
 					{
-						if (next is NrElement)
+						if (next is A.ArcStairCurve)
 							next.mTag = new LandingElement(next,this);
 						else
 							next.mTag = null;
@@ -484,7 +484,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					{
 						Trace.WriteLine(search.ToString());
 						// nur wenn es Standardtreppenelemente sind
-						if (search is XrElement)
+						if (search is A.LinearStairCurve)
 						{
 							// Each flight gets its own copy of the properties, with an empty input
 							// polygon, which is later filled with the start and end points of that
@@ -540,7 +540,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							// landing, so the next flight starts that much further along.
 							if (this.mArcElements.Count > 0)
 							{
-								LandingElement last				= (this.mArcElements[this.mArcElements.Count - 1] as NrElement).Tag as LandingElement;
+								LandingElement last				= (this.mArcElements[this.mArcElements.Count - 1] as A.ArcStairCurve).Tag as LandingElement;
 								last.mOffsetEnd					= offsetEndLast;
 							}
 							break;
@@ -603,8 +603,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 
 					// The names are swapped: next holds the landing before this flight, and prev
 					// holds the landing after it.
-					NrElement next					= dummy.mPrevElement as NrElement;
-					NrElement prev					= dummy.mNextElement as NrElement;
+					A.ArcStairCurve next					= dummy.mPrevElement as A.ArcStairCurve;
+					A.ArcStairCurve prev					= dummy.mNextElement as A.ArcStairCurve;
 
 					if (tos.mProps.StairSteps < 1)
 						return false;	
@@ -926,7 +926,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			    // Laufe durchgeht alle Treppenelemente
 			    for (CurveBaseEle run = elem[0]; run != null; run = run.mNextElement)
 			    {
-				    if (run is XrElement)
+				    if (run is A.LinearStairCurve)
 				    {
 
 					    // Alles dazwischen erledigt eine schon bestehende Treppen klasse.
@@ -956,7 +956,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			    for (CurveBaseEle run = elem[0]; run != null; run = run.mNextElement)
 			    {
 				    // Ist es ein Podestelement
-				    if (run is NrElement)
+				    if (run is A.ArcStairCurve)
 				    {
 					    LandingElement arc			= run.Tag as LandingElement;
 					    Poly2 ret2					= arc.GetPoly2(this);
@@ -990,7 +990,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						    pieces.Add(finalPP);
 
 						    // suche nach der folgenden treppe
-						    XrElement f2				= run.mNextElement as XrElement;
+						    A.LinearStairCurve f2				= run.mNextElement as A.LinearStairCurve;
 						    if (f2 != null)
 						    {
 							    SolidStaircase ss		= f2.Tag as SolidStaircase;
