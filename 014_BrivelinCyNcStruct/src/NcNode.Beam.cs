@@ -47,15 +47,18 @@ namespace Brivelin.CyNcStruct
                 node.Name = name;
                 node.MaterialID = matID;
                 node.Movements.Add(new NcMovementMatrix(matrix));
+                node.Parameter.Set(new NcPara(Grammar.LEN, length, null));
+                node.Parameter.Set(new NcPara(Grammar.WDT, width, null));
+                node.Parameter.Set(new NcPara(Grammar.HGT, height, null));
 
-                SolidBrick brick = new SolidBrick(node, name, null, null, null);
-                brick.Parameter[0].mVal.dVal = length;
-                brick.Parameter[1].mVal.dVal = width;
-                brick.Parameter[2].mVal.dVal = height;
+                SolidBrick brick = new SolidBrick(node, name, "&" + Grammar.LEN, "&" + Grammar.WDT, "&" + Grammar.HGT);
                 brick.MaterialID = matID;
-                brick.Movements.Add(new NcMovementTranslation(new Vector3(0.5 * length, 0.0, 0.0) + PostureOffset(posture, width, height)));
+                string[] offset = PostureOffset(posture);
+                brick.Movements.Add(new NcMovementTranslation("&" + Grammar.LEN + "*0.5", offset[0], offset[1]));
                 node.Solids.Add(brick);
-                return this.AddClient(node);
+                this.AddClient(node);
+                node.ComputeMovementsAndParameter();
+                return node;
             }
             catch (Exception LogE)
             {
@@ -168,19 +171,49 @@ namespace Brivelin.CyNcStruct
             return Brivelin.CyNcStruct.CAM.CncSaws.CNC_PlaceSaw(this, plane.Point + normal, new PlanePN(plane.Point, normal), null, offset) != null;
         }
 
-        /// <returns>Mitte des Querschnitts, von der Achse aus gesehen.</returns>
-        private static Vector3 PostureOffset(eAxisPosture posture, double width, double height)
+        /// <summary>
+        /// Platte: die Kontur contour (in x, y von matrix) um thickness in Richtung direction gezogen.
+        /// </summary>
+        public NcNode CreateSlabNode(bool withBeams, string name, Matrix34 matrix, Poly2 contour, Vector3 direction, double thickness, int matID)
         {
+            try
+            {
+                NcNode node = new NcNode(this);
+                node.Name = name;
+                node.MaterialID = matID;
+                node.Movements.Add(new NcMovementMatrix(matrix));
+                Vector3 dir = Vector3.Normalize(direction);
+                SolidSlab slab = new SolidSlab(node, name, null, null, null, null, new NcParaCollection(), new NcParaCollection());
+                slab.Parameter[0].mVal.dVal = thickness;
+                slab.Parameter[1].mVal.dVal = dir.x;
+                slab.Parameter[2].mVal.dVal = dir.y;
+                slab.Parameter[3].mVal.dVal = dir.z;
+                slab.MaterialID = matID;
+                slab.SetBottomPolyKoords(contour);
+                node.Solids.Add(slab);
+                return this.AddClient(node);
+            }
+            catch (Exception LogE)
+            {
+                Logging.Log(this, LogE.StackTrace);
+            }
+            return null;
+        }
+
+        /// <returns>Mitte des Querschnitts (y, z) von der Achse aus, als Ausdrücke der Knotenparameter.</returns>
+        private static string[] PostureOffset(eAxisPosture posture)
+        {
+            string halfW = "&" + Grammar.WDT + "*0.5", halfH = "&" + Grammar.HGT + "*0.5";
             switch (posture)
             {
-                case eAxisPosture.eYPos: return new Vector3(0.0, 0.0, -0.5 * height);
+                case eAxisPosture.eYPos: return new string[] { "0", "0-" + halfH };
                 case eAxisPosture.eYNeg:
-                case eAxisPosture.XL: return new Vector3(0.0, 0.0, 0.5 * height);
-                case eAxisPosture.eZPos: return new Vector3(0.0, 0.5 * width, -0.5 * height);
-                case eAxisPosture.eZNeg: return new Vector3(0.0, -0.5 * width, -0.5 * height);
-                case eAxisPosture.WYPosUpBinde: return new Vector3(0.0, 0.5 * width, 0.5 * height);
-                case eAxisPosture.WYNegUpBinde: return new Vector3(0.0, -0.5 * width, 0.5 * height);
-                default: return new Vector3(0.0, 0.0, 0.0);
+                case eAxisPosture.XL: return new string[] { "0", halfH };
+                case eAxisPosture.eZPos: return new string[] { halfW, "0-" + halfH };
+                case eAxisPosture.eZNeg: return new string[] { "0-" + halfW, "0-" + halfH };
+                case eAxisPosture.WYPosUpBinde: return new string[] { halfW, halfH };
+                case eAxisPosture.WYNegUpBinde: return new string[] { "0-" + halfW, halfH };
+                default: return new string[] { "0", "0" };
             }
         }
 
