@@ -93,7 +93,7 @@ namespace A
             #region Handlaufebne festlegen
             StairCurve linksHandlaufkurve = this.CreateHandrailCurve(0, 0.1, this.CurveBorderLeft);
             StairCurve rechtsHandlaufkurve = this.CreateHandrailCurve(0, 0.1, this.CurveBorderRight);
-            bool hlEbene = this.jl.L(true, linksHandlaufkurve, rechtsHandlaufkurve);
+            bool hlEbene = this.jl.ProjectSteps(true, linksHandlaufkurve, rechtsHandlaufkurve);
             #endregion
 
             if (lbHandlaufIstLinks) {

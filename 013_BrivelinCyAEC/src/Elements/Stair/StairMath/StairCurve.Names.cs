@@ -11,6 +11,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal bool H(int iRows, double dLange, double dBreite) { return dAskAnzahlung(iRows, dLange, dBreite); }
         internal StepPoint abz(int iRows) { return GetStep(iRows); }
         internal double aby(int I) { return dGetElemDistance(I); }
+        internal double acb(int iRows) { return dGetEwigkeit(iRows); }
+        internal double acc(int iRows) { return dGetBahnLaenge(iRows); }
         internal bool P(int I) { return IsArc(I); }
         internal bool T(int I) { return IsLine(I); }
         internal bool M(int A, int B) { return dElemState(A, B); }

@@ -88,7 +88,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 
 		private StairCurve mCurveWalkingLineRight;
 
-		internal A.JJ jl;
+		internal A.WinderDistributor jl;
 
 		internal A.VR jm;
 
@@ -332,10 +332,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10504)));
 				}
-				jl = new A.JJ(this);
+				jl = new A.WinderDistributor(this);
 				// Capacity of one group per input point plus one, which is the most groups the
 				// loop below can register.
-				jl.L(mProps.InputPolygon.Points.Count + 1);
+				jl.Reset(mProps.InputPolygon.Points.Count + 1);
 				if (!walkingLine.H(mProps.StairSteps - 1, mProps.Going, mProps.StepHeight))
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10504)));
@@ -424,7 +424,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						}
 						// cntGroups advances only when the group was accepted, so rejected groups
 						// leave no gap in the numbering.
-						if (!repeat && jl.M(cntGroups, startPos, endPos))
+						if (!repeat && jl.SetZoneRange(cntGroups, startPos, endPos))
 						{
 							cntGroups++;
 						}
@@ -436,17 +436,17 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				double rangeStart = 0.0;
 				double rangeEnd = walkingLine.Lenght - 0.5 * mProps.Going;
 				int index = 0;
-				while (index < jl.L.Count)
+				while (index < jl.Zones.Count)
 				{
-					A.BJ current = jl.L[index];
+					A.WinderZone current = jl.Zones[index];
 					// Reads one entry past the current index for the last group. This relies on
 					// the collection's indexer returning null there rather than throwing.
-					A.BJ next = jl.L[index + 1];
+					A.WinderZone next = jl.Zones[index + 1];
 					if (next != null)
 					{
-						rangeEnd = 0.5 * (current.kb + next.ka);
+						rangeEnd = 0.5 * (current.End + next.Start);
 					}
-					current.P(rangeStart, rangeEnd);
+					current.SetBounds(rangeStart, rangeEnd);
 					rangeStart = rangeEnd;
 					rangeEnd = walkingLine.Lenght - 0.5 * mProps.Going;
 					index++;
@@ -454,48 +454,48 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				bool retry = true;
 				bool valid = false;
 				long pass = 0L;
-				int cntDivisions = jl.L.Count;
+				int cntDivisions = jl.Zones.Count;
 				// Minimum difference, 0.08 m, that the balancing tries to keep between adjacent
 				// values. Entries below it are adjusted and the pass is retried.
 				double minDifference = 0.08;
-				jl.L(3, 0.0);
+				jl.PrepareZones(3, 0.0);
 				retry = true;
 				pass = 0L;
 				// Up to 10 full balancing passes. A pass is retried when any group fails, the
 				// overall check fails, or a difference stays below minDifference.
 				for (; retry && pass < 10; pass++)
 				{
-					jl.L();
+					jl.ResetCurves();
 					index = 0;
 					valid = true;
 					for (; index < cntDivisions && valid; index++)
 					{
-						valid = jl.L[index].L();
+						valid = jl.Zones[index].Distribute();
 					}
 					if (!valid)
 					{
-						jl.acg();
+						jl.IncreaseAllSpreads();
 					}
 					else
 					{
-						retry = !jl.M();
+						retry = !jl.ProjectRightCurve();
 						if (retry)
 						{
-							jl.acg();
+							jl.IncreaseAllSpreads();
 						}
 						else
 						{
 							for (index = 0; index < cntDivisions; index++)
 							{
-								if (jl.acd(index) < minDifference)
+								if (jl.UpdateMinGoing(index) < minDifference)
 								{
-									jl.ace(index);
+									jl.IncreaseSpread(index);
 									retry = true;
 								}
 							}
 							if (!retry)
 							{
-								retry = jl.acf() < minDifference;
+								retry = jl.GetMinGoing() < minDifference;
 							}
 						}
 					}
@@ -510,19 +510,19 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						double limit = minDifference / (double)(1 + pass);
 						for (index = 0; index < cntDivisions; index++)
 						{
-							if (jl.acd(index) < limit)
+							if (jl.UpdateMinGoing(index) < limit)
 							{
-								jl.M(index, limit);
+								jl.SetOffset(index, limit);
 							}
 						}
-						jl.L();
+						jl.ResetCurves();
 						for (index = 0; index < cntDivisions; index++)
 						{
-							jl.L[index].L();
+							jl.Zones[index].Distribute();
 						}
-						if (jl.M())
+						if (jl.ProjectRightCurve())
 						{
-							retry = jl.acf() < limit - 1E-08;
+							retry = jl.GetMinGoing() < limit - 1E-08;
 						}
 						else
 						{
@@ -589,7 +589,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			StairCurve curveRight = CreateHandrailCurve(railDist, 0.1, CurveBorderRight);
 			// Steps are redistributed onto the handrail curves so element positions match the
 			// rail, not the stair border.
-			jl.L(withArcline: true, curveLeft, curveRight);
+			jl.ProjectSteps(true, curveLeft, curveRight);
 			StairCurve railCurve = (isLeft ? curveLeft : curveRight);
 			Vector2List spline = railCurve.CreateSpline(0.0, withArcline: true);
 			foreach (CurveBaseEle curveBaseEle in railCurve.Elements)
@@ -749,7 +749,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			StairCurve railCurve = null;
 			StairCurve curveLeft = CreateHandrailCurve(0.0 - railDist, 0.1, CurveBorderLeft);
 			StairCurve curveRight = CreateHandrailCurve(railDist, 0.1, CurveBorderRight);
-			jl.L(withArcline: true, curveLeft, curveRight);
+			jl.ProjectSteps(true, curveLeft, curveRight);
 			railCurve = (isLeft ? curveLeft : curveRight);
 			Vector2List spline = railCurve.CreateSpline(0.0, withArcline: true);
 			return M(isLeft, handrail, railCurve, spline);
@@ -1061,7 +1061,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				double railDist = handrail.HandrailWidth / 2.0;
 				StairCurve curveLeft = CreateHandrailCurve(0.0 - railDist, 0.1, CurveBorderLeft);
 				StairCurve curveRight = CreateHandrailCurve(railDist, 0.1, CurveBorderRight);
-				jl.L(withArcline: true, curveLeft, curveRight);
+				jl.ProjectSteps(true, curveLeft, curveRight);
 				StairCurve railCurve = ((handrail != mProps.HandrailLeft) ? curveRight : curveLeft);
 				SolidCollList solidCollList = new SolidCollList();
 				NcTree ncTree = new NcTree();
@@ -1761,7 +1761,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10504)));
 				}
-				if (!jl.L(withArcline: false, borderLeft, borderRight))
+				if (!jl.ProjectSteps(false, borderLeft, borderRight))
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10504)));
 				}
@@ -1886,7 +1886,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			if (left.Stairs.Count < 1 || right.Stairs.Count < 1)
 			{
-				jl.L(withArcline: true, left, right);
+				jl.ProjectSteps(true, left, right);
 			}
 			StairStepBaseCollection stairStepBaseCollection = new StairStepBaseCollection();
 			for (int i = 0; i <= CurveWalkingLine.CntSteps; i++)
@@ -1901,7 +1901,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			if (sCBase.CurveBorderLeft.Stairs.Count < 1 || sCBase.CurveBorderRight.Stairs.Count < 1)
 			{
-				jl.L(withArcline: true, sCBase.CurveBorderLeft, sCBase.CurveBorderRight);
+				jl.ProjectSteps(true, sCBase.CurveBorderLeft, sCBase.CurveBorderRight);
 			}
 			StairStepBaseCollection stairStepBaseCollection = new StairStepBaseCollection();
 			for (int i = 0; i <= sCBase.CurveWalkingLine.CntSteps; i++)
