@@ -1198,12 +1198,12 @@ namespace Brivelin.CyAEC.Elements
 				switch (props.StairType)
 				{
 					case eStairType.WoodenStaircase:
-						staircaseModel = new StaircaseWTraditional(props);
+						staircaseModel = new A.TJ(props);
 						break;
 					case eStairType.SolidStaircase:
 					// Unknown stair types fall back to the solid small-landing model.
 					default:
-						staircaseModel = new LandingStaircaseSSmall(props);
+						staircaseModel = new L_SolidStair(props);
 						break;
 					case eStairType.WoodenLanding:
 						staircaseModel = new L_WoodenTraditional(props);

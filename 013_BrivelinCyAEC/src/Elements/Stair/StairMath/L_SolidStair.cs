@@ -21,7 +21,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// Konstruktor
 		/// </summary>
 		public L_SolidStair(BaseStairProperties props)
-			: base(props,eStairType.SolidStaircase)
+			: base(props,eStairType.A.SR)
 		{
 
 		}
@@ -34,7 +34,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			// Solid stairs keep a minimum distance between the last step and a landing, which
 			// depends on rise, going and slab thickness.
-			return SolidStaircase.ComputeMinOffset(onStart,stepHeight,going,thickness);
+			return A.SR.CalculateSlopeOffset(onStart,stepHeight,going,thickness);
 		}
 		/// <summary>
 		/// Berechnung der Feststoffgeometrie der L-Treppe.
@@ -113,7 +113,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							A.LinearStairCurve f							= run.mNextElement as A.LinearStairCurve;
 							if (f != null)
 							{
-								SolidStaircase st			= f.Tag as SolidStaircase;
+								A.SR st			= f.Tag as A.SR;
 								// finale Podestkante ist noch am Ende zu beschneiden
 								if (st != null && st.mSolid != null)
 								{
@@ -144,7 +144,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							A.LinearStairCurve p							= run.mPrevElement as A.LinearStairCurve;
 							if (p != null)
 							{
-								SolidStaircase st				= p.Tag as SolidStaircase;
+								A.SR st				= p.Tag as A.SR;
 								// finale Podestkante ist noch am Ende zu beschneiden
 								if (st != null && st.mSolid != null)
 								{
@@ -194,13 +194,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				if (holeFirst != null)
 				{
 					// links anhaengen.
-					(this.Flights[0] as SolidStaircase).mSolid.Difference(holeFirst);
+					(this.Flights[0] as A.SR).mSolid.Difference(holeFirst);
 				}
 
 				if (holeLast != null)
 				{
 					// rechts anhaengen.
-					(this.Flights[this.Flights.Length - 1] as SolidStaircase).mSolid.Difference(holeLast);
+					(this.Flights[this.Flights.Length - 1] as A.SR).mSolid.Difference(holeLast);
 				}
 			}
 			catch (Exception ex)

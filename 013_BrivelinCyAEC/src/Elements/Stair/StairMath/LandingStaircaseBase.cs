@@ -39,7 +39,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// </summary>
 		private double mGoing;
 
-		private eStairType	mStairType = eStairType.SolidStaircase;
+		private eStairType	mStairType = eStairType.A.SR;
 
 		/// <summary>
 		/// Bogenelemente
@@ -356,7 +356,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						// The landing sits at the height of all steps counted so far, including
 						// the first step of each flight.
 						nextLand.mLevelZ		= this.mHeightStair * cntSteps;
-						sc.mFlightType			= eFlightType.Landing;
+						sc.jm			= A.VR.M;
 					}
 					else
 					{
@@ -497,15 +497,15 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 								case eStairType.WoodenStaircase:
 								case eStairType.WoodenLanding:
 								{
-									StaircaseBase newStl			= new WoodenStaircase(pp);
-									newStl.mIsDerived				= true;
+									StaircaseBase newStl			= new A.TJ(pp);
+									newStl.jn				= true;
 									search.mTag						= newStl;
 									break;
 								}
 								default:
 								{
-									StaircaseBase newStl			= new SolidStaircase(pp);
-									newStl.mIsDerived				= true;
+									StaircaseBase newStl			= new A.SR(pp);
+									newStl.jn				= true;
 									search.mTag						= newStl;
 									break;
 								}
@@ -993,7 +993,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						    A.LinearStairCurve f2				= run.mNextElement as A.LinearStairCurve;
 						    if (f2 != null)
 						    {
-							    SolidStaircase ss		= f2.Tag as SolidStaircase;
+							    A.SR ss		= f2.Tag as A.SR;
 
 							    if (ss != null && ss.mSolid != null)
 							    {

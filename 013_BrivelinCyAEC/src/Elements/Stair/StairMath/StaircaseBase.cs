@@ -555,7 +555,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 
 		private void ComputeElementPositions(StairCurve curve, double distance)
 		{
-			Vector2List spline = curve.CreateSpline(0.0, withArcline: false);
+			Vector2List spline = curve.CreateSpline(0.0, top: false);
 			foreach (CurveBaseEle curveBaseEle in curve.Elements)
 			{
 				if (curveBaseEle.ClippSpline(spline) != null)
@@ -591,7 +591,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			// rail, not the stair border.
 			jl.ProjectSteps(true, curveLeft, curveRight);
 			StairCurve railCurve = (isLeft ? curveLeft : curveRight);
-			Vector2List spline = railCurve.CreateSpline(0.0, withArcline: true);
+			Vector2List spline = railCurve.CreateSpline(0.0, top: true);
 			foreach (CurveBaseEle curveBaseEle in railCurve.Elements)
 			{
 				Vector2List clipped = curveBaseEle.ClippSpline(spline);
@@ -751,7 +751,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			StairCurve curveRight = CreateHandrailCurve(railDist, 0.1, CurveBorderRight);
 			jl.ProjectSteps(true, curveLeft, curveRight);
 			railCurve = (isLeft ? curveLeft : curveRight);
-			Vector2List spline = railCurve.CreateSpline(0.0, withArcline: true);
+			Vector2List spline = railCurve.CreateSpline(0.0, top: true);
 			return M(isLeft, handrail, railCurve, spline);
 		}
 
@@ -779,7 +779,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				{
 					continue;
 				}
-				Vector2List clipped = CurveBaseEle.ClippSpline(nClippToStart: true, element.StartX, element.EndX, spline);
+				Vector2List clipped = CurveBaseEle.ClippSpline(true, element.StartX, element.EndX, spline);
 				if (clipped == null)
 				{
 					continue;
@@ -1074,13 +1074,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					form = handrail.Handrailform;
 					// The spline is offset by half the profile thickness, up for the handrail and
 					// down for the foot rail, so the profile rests on or hangs from the curve.
-					spline = railCurve.CreateSpline(0.5 * handrail.HandrailThickness, withArcline: true);
+					spline = railCurve.CreateSpline(0.5 * handrail.HandrailThickness, top: true);
 				}
 				else
 				{
 					rectSize = new Vector2(handrail.FoodrailWidth, handrail.FoodrailThickness);
 					form = handrail.Foodrailform;
-					spline = railCurve.CreateSpline(-0.5 * handrail.FoodrailThickness, withArcline: true);
+					spline = railCurve.CreateSpline(-0.5 * handrail.FoodrailThickness, top: true);
 				}
 				Poly2 polyCross = CreatePolyCross(form, rectSize);
 				Vector3List mainPoints = new Vector3List();
@@ -1892,7 +1892,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			for (int i = 0; i <= CurveWalkingLine.CntSteps; i++)
 			{
 				StairStepBase value = stepTemplate.newStep(this, i);
-				stairStepBaseCollection.L(value);
+				stairStepBaseCollection.Add(value);
 			}
 			return stairStepBaseCollection;
 		}
@@ -1907,7 +1907,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			for (int i = 0; i <= sCBase.CurveWalkingLine.CntSteps; i++)
 			{
 				StairStepBase value = stepTemplate.newStep(sCBase, i);
-				stairStepBaseCollection.L(value);
+				stairStepBaseCollection.Add(value);
 			}
 			return stairStepBaseCollection;
 		}
@@ -2033,7 +2033,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				// the solid covers the top landing.
 				if (curve.Elements.IndexOf(element) == curve.Elements.Count - 1 && jm == A.VR.M)
 				{
-					double lastGoing = A.SR.M(withLastStepExtendet: true, mProps.StepHeight, mProps.Going, mProps.FlightpanelThickness);
+					double lastGoing = A.SR.CalculateSlopeOffset(true, mProps.StepHeight, mProps.Going, mProps.FlightpanelThickness);
 					extension = mProps.Going;
 					skipLast = 0;
 					if (curve.Stairs.Count > 1)
@@ -2442,8 +2442,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				mAddHeight = addHeight;
 				Poly3List faces = new Poly3List();
 				double splineOffset = offset;
-				Vector2List splineLeft = CurveBorderLeft.CreateSpline(splineOffset, withArcline: false);
-				Vector2List splineRight = CurveBorderRight.CreateSpline(splineOffset, withArcline: false);
+				Vector2List splineLeft = CurveBorderLeft.CreateSpline(splineOffset, top: false);
+				Vector2List splineRight = CurveBorderRight.CreateSpline(splineOffset, top: false);
 				Poly3List sidesLeft = M(false, A.ER.M, splineLeft, CurveBorderLeft);
 				Poly3List sidesRight = M(false, A.ER.M, splineRight, CurveBorderRight);
 				faces.Add(CreateStartFace(sidesLeft, sidesRight, aboveStair, addHeight));
