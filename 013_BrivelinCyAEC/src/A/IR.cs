@@ -85,6 +85,19 @@ namespace A
             return true;
         }
 
+        public static bool L(MJ line, double offset, ref MJ result)
+        {
+            Line2 moved = null;
+            if (!L((Line2)line, offset, ref moved))
+            {
+                return false;
+            }
+            bool usable = line.L;
+            result = new MJ(moved.p1, moved.p2);
+            result.L = usable;
+            return true;
+        }
+
         /// <summary>
         /// Moves the line parallel by offset (to its left for positive values).
         /// </summary>

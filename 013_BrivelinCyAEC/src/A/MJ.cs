@@ -68,6 +68,15 @@ namespace A
         }
 
         /// <summary>
+        /// The direction of the line (end minus start).
+        /// </summary>
+        public void YL(out double dx, out double dy)
+        {
+            dx = XL - OL;
+            dy = IL - NL;
+        }
+
+        /// <summary>
         /// True if the two lines cross inside both of them. Lines that only touch at their ends
         /// (as neighbours on a walking line do) and parallel lines do not count.
         /// </summary>

@@ -21,7 +21,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// Konstruktor
 		/// </summary>
 		public L_SolidStair(BaseStairProperties props)
-			: base(props,eStairType.A.SR)
+			: base(props,eStairType.SolidStaircase)
 		{
 
 		}
@@ -115,7 +115,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							{
 								A.SR st			= f.Tag as A.SR;
 								// finale Podestkante ist noch am Ende zu beschneiden
-								if (st != null && st.mSolid != null)
+								if (st != null && st.mFlightPanel != null)
 								{
 									// A box of stair width plus 1.0 and height 1.0, set right
 									// below the landing underside at the start of the next flight,
@@ -136,7 +136,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 										arc.mLevelZ - this.mProps.FlightpanelThickness
 										- this.mProps.StepThickness - h);
 
-									st.mSolid.Difference(f2);
+									st.mFlightPanel.Difference(f2);
 								}
 							}
 
@@ -146,7 +146,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							{
 								A.SR st				= p.Tag as A.SR;
 								// finale Podestkante ist noch am Ende zu beschneiden
-								if (st != null && st.mSolid != null)
+								if (st != null && st.mFlightPanel != null)
 								{
 									// The flight before the landing is cut by the difference
 									// polygon from the panel underside upwards, so that it ends at
@@ -160,7 +160,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						
 									ret3.Closed						= true;
 									f2.Sweep(ret3,verts,mProps.mMatFlightpanelID,mProps.mMatFlightpanelID,mProps.mMatFlightpanelID);
-									st.mSolid.Difference(f2);
+									st.mFlightPanel.Difference(f2);
 								}
 							}
 						}
@@ -194,13 +194,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				if (holeFirst != null)
 				{
 					// links anhaengen.
-					(this.Flights[0] as A.SR).mSolid.Difference(holeFirst);
+					(this.Flights[0] as A.SR).mFlightPanel.Difference(holeFirst);
 				}
 
 				if (holeLast != null)
 				{
 					// rechts anhaengen.
-					(this.Flights[this.Flights.Length - 1] as A.SR).mSolid.Difference(holeLast);
+					(this.Flights[this.Flights.Length - 1] as A.SR).mFlightPanel.Difference(holeLast);
 				}
 			}
 			catch (Exception ex)

@@ -39,7 +39,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// </summary>
 		private double mGoing;
 
-		private eStairType	mStairType = eStairType.A.SR;
+		private eStairType	mStairType = eStairType.SolidStaircase;
 
 		/// <summary>
 		/// Bogenelemente
@@ -995,7 +995,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						    {
 							    A.SR ss		= f2.Tag as A.SR;
 
-							    if (ss != null && ss.mSolid != null)
+							    if (ss != null && ss.mFlightPanel != null)
 							    {
 								    // finale Podestkante ist noch am Ende zu beschneiden
 								    double h			= 1.0;

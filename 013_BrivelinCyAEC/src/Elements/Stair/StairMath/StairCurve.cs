@@ -600,8 +600,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal bool dAskLW(ArcStairCurve wr1, ArcStairCurve wr2, out MJ dl1) {
             dl1 = new MJ();
 
-            Vector2 wr1e = new Vector2(wr1.O);
-            Vector2 wr2a = new Vector2(wr2.O);
+            Vector2 wr1e = new Vector2(wr1.Center);
+            Vector2 wr2a = new Vector2(wr2.Center);
             Vector2 pm = new Vector2();
 
             MJ dl1a = new MJ();
@@ -851,7 +851,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             if (Util.Abs(pArc.mRadius) < 1e-8) {
                 return false;
             }
-            SCN.p1.CopyValuesFrom(pArc.O);
+            SCN.p1.CopyValuesFrom(pArc.Center);
             if (!pArc.GetPositionXY(pArc.mLength / 2.0, ref SCN.p2)) {
                 return false;
             }
