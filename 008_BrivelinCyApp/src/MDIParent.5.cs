@@ -12,12 +12,12 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.PlugIn;
 using Brivelin.CyCore.Settings;
 using Brivelin.PrilaZo.Configuration;
-using Brivelin.PrilaZo.Gdi;
 using Brivelin.PrilaZo.Win32;
 using Infragistics.Win;
 using Infragistics.Win.UltraWinTabbedMdi;
 using Infragistics.Win.UltraWinToolbars;
 using Application = Brivelin.CyCore.Application;
+using ToolClickEventHandler = Brivelin.CyCore.PlugIn.ToolClickEventHandler;
 
 namespace Brivelin.CyApp
 {
@@ -55,14 +55,14 @@ namespace Brivelin.CyApp
 
 			try
 			{
-				PopupMenuTool culturesMenu = MainToolbarsManager.Tools["PopupCultures"] as PopupMenuTool;
+				PopupMenuTool culturesMenu = MainToolbarsManager.Tools[A.MR.L(4660)] as PopupMenuTool;
 				if( culturesMenu != null )
 				{
 					// add localized product path to search (i.e. .../Culture_en-US)
 					string selectedCultureName = "en-US";
 					// The stored registry value wins; "en-US" is only the fallback when nothing
 					// has been saved.
-					selectedCultureName = RegistryAccess.GetStringRegistryValue( "PopupCultures", selectedCultureName );
+					selectedCultureName = RegistryAccess.GetStringRegistryValue( A.MR.L(4660), selectedCultureName );
 
 					CultureInfo[] ci = CultureInfo.GetCultures( CultureTypes.SpecificCultures );
 
@@ -125,7 +125,7 @@ namespace Brivelin.CyApp
 		{
 			try
 			{
-				ba = new ManagedPipe( "CyStartEventPipe", ManagedPipe.ManagedPipeType.InputOutput,
+				ba = new ManagedPipe( "CyStartEventPipe", ManagedPipe.ManagedPipeType.Server,
 					ManagedPipe.BlockingMode.Wait, 4096 );
 				ba.Open();
 
@@ -271,11 +271,11 @@ namespace Brivelin.CyApp
 			ToolBase currentTool;
 			Infragistics.Win.Appearance toolAppearance = new Infragistics.Win.Appearance();
 
-			if( toolsEntry.ToolType == ToolsData.TypeOfTool.StateButtonTool )
+			if( toolsEntry.ToolType == ToolsData.TypeOfTool.CheckButton )
 				currentTool = new StateButtonTool( toolsEntry.ToolID.ToString() );
-			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.ButtonTool )
+			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.PushButton )
 				currentTool = new ButtonTool( toolsEntry.ToolID.ToString() );
-			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.PopupMenuTool )
+			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.PopupButton )
 			{
 				currentTool = new PopupMenuTool( toolsEntry.ToolID.ToString() );
 				( currentTool as PopupMenuTool ).DropDownArrowStyle = DropDownArrowStyle.Segmented;
@@ -296,9 +296,9 @@ namespace Brivelin.CyApp
 
 			ToolBase tb;
 			tb = bx.Tools.AddTool( currentTool.Key );
-			if( toolsEntry.ToolBarSetting == eToolBarSetting.Hide )
+			if( toolsEntry.ToolBarSetting == eToolBarSetting.invisible )
 			{
-				MainToolbarsCommands.SetToolbarVisiblity( toolsEntry.ToolID.ToString(), toolsEntry.ToolBarSetting, MainToolbarsManager.Tools );
+				A.ToolBarSettingsApplier.ApplySetting( toolsEntry.ToolID.ToString(), toolsEntry.ToolBarSetting, MainToolbarsManager.Tools );
 			}
 			// The instance on the toolbar starts hidden; it is shown later when the owning
 			// category becomes active.
@@ -312,18 +312,18 @@ namespace Brivelin.CyApp
 				firstOneInGroup = false;
 			}
 
-			if( toolsEntry.ToolType == ToolsData.TypeOfTool.PopupMenuTool && toolsEntry.SubOrHowTools != null )
+			if( toolsEntry.ToolType == ToolsData.TypeOfTool.PopupButton && toolsEntry.SubOrHowTools != null )
 			{
 				foreach( ToolsData subToolsEntry in toolsEntry.SubOrHowTools )
 				{
 					ToolBase currentSubTool;
 					Infragistics.Win.Appearance subToolAppearance = new Infragistics.Win.Appearance();
 
-					if( subToolsEntry.ToolType == ToolsData.TypeOfTool.StateButtonTool )
+					if( subToolsEntry.ToolType == ToolsData.TypeOfTool.CheckButton )
 						currentSubTool = new StateButtonTool( subToolsEntry.ToolID.ToString() );
-					else if( subToolsEntry.ToolType == ToolsData.TypeOfTool.ButtonTool )
+					else if( subToolsEntry.ToolType == ToolsData.TypeOfTool.PushButton )
 						currentSubTool = new ButtonTool( subToolsEntry.ToolID.ToString() );
-					else if( subToolsEntry.ToolType == ToolsData.TypeOfTool.PopupMenuTool )
+					else if( subToolsEntry.ToolType == ToolsData.TypeOfTool.PopupButton )
 						currentSubTool = new PopupMenuTool( subToolsEntry.ToolID.ToString() );
 					else
 						continue;
@@ -360,11 +360,11 @@ namespace Brivelin.CyApp
 		/// </summary>
 		private void _DoDocumentRelatedEnableOrDisable( bool enableOrDisable )
 		{
-			foreach( EB container in be )
+			foreach( MenuBarData container in be )
 			{
 				if( container != null )
 				{
-					foreach( KeyValuePair<ToolBase, MenuEntry> kvp in container.eu )
+					foreach( KeyValuePair<ToolBase, MenuEntry> kvp in container.ToolList )
 					{
 						ToolBase tb = kvp.Key;
 						MenuEntry me = kvp.Value;
@@ -389,7 +389,7 @@ namespace Brivelin.CyApp
 		/// nested ones, is recorded in the container so enabling can later reach it.
 		/// Document-related tools start disabled when no document is open.
 		/// </summary>
-		private ToolBase _GetNewTool( MenuEntry entry, ImageList imageList, IB container )
+		private ToolBase _GetNewTool( MenuEntry entry, ImageList imageList, List<KeyValuePair<ToolBase, MenuEntry>> container )
 		{
 			if( entry == null )
 				return null;
@@ -400,7 +400,7 @@ namespace Brivelin.CyApp
 			if( Application.DocList.Count == 0 )
 				bEnabled = false;
 
-			if( entry.MenuEntryType == MenuEntry.EntryType.ButtonTool )
+			if( entry.MenuEntryType == MenuEntry.EntryType.Entry )
 			{
 				ButtonTool bt = new ButtonTool( entry.EntryID.ToString() );
 				if( entry.DocumentRelated )
@@ -410,7 +410,7 @@ namespace Brivelin.CyApp
 				int index = MainToolbarsManager.Tools.Add( newTool );
 				container.Add( new KeyValuePair<ToolBase, MenuEntry>( newTool, entry ) );
 			}
-			else if( entry.MenuEntryType == MenuEntry.EntryType.StateButtonTool )
+			else if( entry.MenuEntryType == MenuEntry.EntryType.StateEntry )
 			{
 				StateButtonTool sbt = new StateButtonTool( entry.EntryID.ToString() );
 				if( entry.DocumentRelated )
@@ -435,7 +435,7 @@ namespace Brivelin.CyApp
 				MainToolbarsManager.Tools.Add( newTool );
 				container.Add( new KeyValuePair<ToolBase, MenuEntry>( newTool, entry ) );
 			}
-			else if( entry.MenuEntryType == MenuEntry.EntryType.PopupMenuTool )
+			else if( entry.MenuEntryType == MenuEntry.EntryType.SubMenu )
 			{
 				PopupMenuTool pmt = new PopupMenuTool( entry.EntryID.ToString() );
 				pmt.DropDownArrowStyle = DropDownArrowStyle.None;
@@ -494,11 +494,11 @@ namespace Brivelin.CyApp
 			ToolBase currentHowTool;
 			Infragistics.Win.Appearance toolAppearance = new Infragistics.Win.Appearance();
 
-			if( toolsEntry.ToolType == ToolsData.TypeOfTool.StateButtonTool )
+			if( toolsEntry.ToolType == ToolsData.TypeOfTool.CheckButton )
 				currentHowTool = new StateButtonTool( toolsEntry.ToolID.ToString() );
-			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.ButtonTool )
+			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.PushButton )
 				currentHowTool = new ButtonTool( toolsEntry.ToolID.ToString() );
-			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.PopupMenuTool )
+			else if( toolsEntry.ToolType == ToolsData.TypeOfTool.PopupButton )
 				currentHowTool = new PopupMenuTool( toolsEntry.ToolID.ToString() );
 			else
 				return;
@@ -523,9 +523,9 @@ namespace Brivelin.CyApp
 				{
 					int index = MainToolbarsManager.Tools.Add( currentHowTool );
 					ToolBase tb = bz.Tools.AddTool( currentHowTool.Key );
-					if( toolsEntry.ToolBarSetting == eToolBarSetting.Hide )
+					if( toolsEntry.ToolBarSetting == eToolBarSetting.invisible )
 					{
-						MainToolbarsCommands.SetToolbarVisiblity( toolsEntry.ToolID.ToString(), toolsEntry.ToolBarSetting, MainToolbarsManager.Tools );
+						A.ToolBarSettingsApplier.ApplySetting( toolsEntry.ToolID.ToString(), toolsEntry.ToolBarSetting, MainToolbarsManager.Tools );
 					}
 
 					if( tb != null )
@@ -601,7 +601,7 @@ namespace Brivelin.CyApp
 			{
 				#region Get MRU List
 				// clear them all first
-				ListTool lt = MainToolbarsManager.Tools["MRU_ListTools"] as ListTool;
+				ListTool lt = MainToolbarsManager.Tools[A.MR.L(6102)] as ListTool;
 				if( lt != null && lt.ListToolItems != null )
 				{
 					lt.ListToolItems.Clear();
