@@ -43,6 +43,16 @@ namespace GarmeZo
     }
 
     /// <summary>
+    /// Schnittmenge of polygon lists, on the first subject polygon's plane; empty for no subject.
+    /// </summary>
+    public static Poly3List Intersection(Poly3List subject, Poly3List clip)
+    {
+      if ((subject == null) || (subject.Count == 0))
+        return (new Poly3List());
+      return (Clip(Poly2Clipper.OperationType.Intersection, subject[0], subject, clip));
+    }
+
+    /// <summary>
     /// Copy without duplicate and collinear points.
     /// </summary>
     public C1Poly3W DeleteAligningPoints()

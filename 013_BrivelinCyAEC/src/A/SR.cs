@@ -134,7 +134,7 @@ namespace A
 			{
 				if (!this.jn)
 				{
-					this.mProps.NL();
+					this.mProps.GetMaterialsIDs();
 				}
 				Brivelin.CySolid.Collections.SolidCollList solidCollList = new Brivelin.CySolid.Collections.SolidCollList();
 				// Without both borders and their Stairs, nothing is built and null is returned.

@@ -320,7 +320,7 @@ namespace A
          try {
             // Property preparation runs only when the flag is false.
             if (!jn) {
-               mProps.NL();
+               mProps.GetMaterialsIDs();
             }
             SolidCollList sl = new SolidCollList();
 

@@ -63,7 +63,9 @@ namespace Brivelin.CyAEC.Elements
     ///<summary>Left</summary>
     Left,
     ///<summary>Right</summary>
-    Right
+    Right,
+    ///<summary>Center (the name of another version)</summary>
+    Middle = Center
   }
 
 	/// <summary>

@@ -77,7 +77,7 @@ namespace Brivelin.CyAEC.Elements
 			properties.Materials.InstantiateVisuMaterials(true);
 			properties.Materials.UpdateVisuMaterials(visualizationMaterials);
 			//init object
-			properties.NL();			
+			properties.GetMaterialsIDs();			
 			UpdateModifiedForced();
 		}
 
@@ -477,7 +477,7 @@ namespace Brivelin.CyAEC.Elements
 						
 						// For insert to LandingObject 
 						StairReplacementDraw stairDraw = new StairReplacementDraw( viewMan, this, mTheStairModel );
-						stairDraw.Insert2DRep(solidList);
+						stairDraw.DrawReplacement(solidList);
 					}
 					else
 					{

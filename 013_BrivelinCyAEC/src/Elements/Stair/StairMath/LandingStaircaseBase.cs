@@ -654,7 +654,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					// Treppe berechnen und ggf. Randprojektion durchfuehren.
 					if (tos.CreateCurves(true,true))
 					{
-						tos.ComputeStair();
+						tos.P();
 						if (!tos.ProjectingTheDisorationEdgesToTheBorder())
 							return false;
 					}

@@ -22,6 +22,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal int GetPoint(double dDistance, ref Vector2 pts) { return GetPointsXY(dDistance, ref pts); }
         internal bool L(ref Vector2 pts) { return GetPointsXY(ref pts); }
         internal int L(Vector2 p1, Vector2 p2, ref double dDist, ref Vector2 px, double dDistTol) { return GetEleBeiPos(p1, p2, ref dDist, ref px, dDistTol); }
+        internal int IntersectLine(Vector2 p1, Vector2 p2, ref double dDist, ref Vector2 px, double dDistTol) { return GetEleBeiPos(p1, p2, ref dDist, ref px, dDistTol); }
         internal int PointXOnLine(Vector2 p1, Vector2 p2, ref double dDist, ref Vector2 px, double dDistTol) { return GetEleBeiPos(p1, p2, ref dDist, ref px, dDistTol); }
         internal bool L(int iStep, double dStart, double dStop, ref Vector2 T) { return GetPointEqualInterval(iStep, dStart, dStop, ref T); }
         internal void L(double dStart, double dMove, double dOrientY, ref Vector2 dpos, ref Vector2 dorient, ref int iRows) { jaMoved(dStart, dMove, dOrientY, ref dpos, ref dorient, ref iRows); }

@@ -124,12 +124,12 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
                 {
                     case eReplacementViewType.viewDefault:
                         {
-                            Viewm.InsertPoly3(Stair, GetPoly3(StairModell), lineSolid, Arrow);
+                            Viewm.InsertPoly3(Stair, GetPoly3(StairModell), lineSolid, Arrow, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Snapable);
                             break;
                         }
                     case eReplacementViewType.viewHalfHalf:
                         {
-                            Viewm.InsertPoly3(Stair, GetPoly3(StairModell), lineDash, Arrow);
+                            Viewm.InsertPoly3(Stair, GetPoly3(StairModell), lineDash, Arrow, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Snapable);
                             break;
                         }
                     // In this mode no arrow is drawn, because only the part up to the cut is
@@ -138,12 +138,12 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
                         break;
                     case eReplacementViewType.viewWithPartingLines:
                         {
-                            Viewm.InsertPoly3(Stair, GetPoly3(StairModell), lineSolid, Arrow);
+                            Viewm.InsertPoly3(Stair, GetPoly3(StairModell), lineSolid, Arrow, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Snapable);
                             break;
                         }
                     default:
                         {
-                            Viewm.InsertPoly3(Stair, GetPoly3(StairModell), lineSolid, Arrow);
+                            Viewm.InsertPoly3(Stair, GetPoly3(StairModell), lineSolid, Arrow, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Snapable);
                             break;
                         }
                 }
@@ -218,14 +218,14 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 
                 foreach (RayXYZ ray in rays.Rays)
                 {
-                    Viewm.InsertLineSegment(Stair, ray.Org, ray.End, lineSolid);
+                    Viewm.InsertLineSegment(Stair, ray.Org, ray.End, lineSolid, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Snapable);
                 }
 
                 RayXYZArray raysdash = NewLines(signListDash);
 
                 foreach (RayXYZ ray in raysdash.Rays)
                 {
-                    Viewm.InsertLineSegment(Stair, ray.Org, ray.End, lineDash);
+                    Viewm.InsertLineSegment(Stair, ray.Org, ray.End, lineDash, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Snapable);
                 }
             }
             catch (Exception ex)
@@ -322,7 +322,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
                                 Vector3 pt = new Vector3(po2.Points[i - 1]);
                                 Vector3 pt2 = new Vector3(po2.Points[i]);
 
-                                Viewm.InsertLineSegment(Stair, pt, pt2, lineSolid);
+                                Viewm.InsertLineSegment(Stair, pt, pt2, lineSolid, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Snapable);
                             }
                             break;
                         }
@@ -331,12 +331,12 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
                             foreach (Line2 drawLineSolid in GetSolidLines(parts))
                             {
                                 // Solid Lines
-                                Viewm.InsertLineSegment(Stair, drawLineSolid.p1, drawLineSolid.p2, lineSolid);
+                                Viewm.InsertLineSegment(Stair, drawLineSolid.p1, drawLineSolid.p2, lineSolid, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Snapable);
                             }
                             foreach (Line2 drawLineDash in GetDashLines(parts))
                             {
                                 // Dashed Lines
-                                Viewm.InsertLineSegment(Stair, drawLineDash.p1, drawLineDash.p2, lineDash);
+                                Viewm.InsertLineSegment(Stair, drawLineDash.p1, drawLineDash.p2, lineDash, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Snapable);
                             }
                             break;
                         }
@@ -345,7 +345,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
                             foreach (Line2 drawLineSolid in GetSolidLines(parts))
                             {
                                 // Solid Lines
-                                Viewm.InsertLineSegment(Stair, drawLineSolid.p1, drawLineSolid.p2, lineSolid);
+                                Viewm.InsertLineSegment(Stair, drawLineSolid.p1, drawLineSolid.p2, lineSolid, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Snapable);
                             }
                             break;
                         }
@@ -354,12 +354,12 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
                             foreach (Line2 drawLineSolid in GetSolidLines(parts))
                             {
                                 // Solid Lines
-                                Viewm.InsertLineSegment(Stair, drawLineSolid.p1, drawLineSolid.p2, lineSolid);
+                                Viewm.InsertLineSegment(Stair, drawLineSolid.p1, drawLineSolid.p2, lineSolid, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Snapable);
                             }
                             foreach (Line2 drawLineDash in GetDashLines(parts))
                             {
                                 // Solid Lines
-                                Viewm.InsertLineSegment(Stair, drawLineDash.p1, drawLineDash.p2, lineSolid);
+                                Viewm.InsertLineSegment(Stair, drawLineDash.p1, drawLineDash.p2, lineSolid, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Snapable);
                             }
                             break;
                         }
@@ -371,7 +371,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
                                 Vector3 pt = new Vector3(po2.Points[i - 1]);
                                 Vector3 pt2 = new Vector3(po2.Points[i]);
 
-                                Viewm.InsertLineSegment(Stair, pt, pt2, lineSolid);
+                                Viewm.InsertLineSegment(Stair, pt, pt2, lineSolid, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Snapable);
                             }
                             break;
                         }
@@ -786,7 +786,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 
                 // Only the first contour of the union is used. If the union splits into several
                 // contours, the rest are ignored.
-                Poly2Ex ret = Poly2Clipper.Clip(Poly2Clipper.OperationType.operationUnion, new Poly2Ex(lw),
+                Poly2Ex ret = Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, new Poly2Ex(lw),
                     new Poly2Ex(poly));
 
                 if (ret != null)
