@@ -47,15 +47,18 @@ namespace Brivelin.CyNcStruct
                 node.Name = name;
                 node.MaterialID = matID;
                 node.Movements.Add(new NcMovementMatrix(matrix));
+                node.Parameter.Set(new NcPara(Grammar.LEN, length, null));
+                node.Parameter.Set(new NcPara(Grammar.WDT, width, null));
+                node.Parameter.Set(new NcPara(Grammar.HGT, height, null));
 
-                SolidBrick brick = new SolidBrick(node, name, null, null, null);
-                brick.Parameter[0].mVal.dVal = length;
-                brick.Parameter[1].mVal.dVal = width;
-                brick.Parameter[2].mVal.dVal = height;
+                SolidBrick brick = new SolidBrick(node, name, "&" + Grammar.LEN, "&" + Grammar.WDT, "&" + Grammar.HGT);
                 brick.MaterialID = matID;
-                brick.Movements.Add(new NcMovementTranslation(new Vector3(0.5 * length, 0.0, 0.0) + PostureOffset(posture, width, height)));
+                string[] offset = PostureOffset(posture);
+                brick.Movements.Add(new NcMovementTranslation("&" + Grammar.LEN + "*0.5", offset[0], offset[1]));
                 node.Solids.Add(brick);
-                return this.AddClient(node);
+                this.AddClient(node);
+                node.ComputeMovementsAndParameter();
+                return node;
             }
             catch (Exception LogE)
             {
@@ -131,17 +134,86 @@ namespace Brivelin.CyNcStruct
             return null;
         }
 
-        /// <returns>Mitte des Querschnitts, von der Achse aus gesehen.</returns>
-        private static Vector3 PostureOffset(eAxisPosture posture, double width, double height)
+        /// <summary>
+        /// Hängt eine Kopie des Vorlageknotens an, so dass seine Globalmatrix matrix ist.
+        /// </summary>
+        public NcNode PlaceTemplateNode(bool withBeams, NcNode template, Matrix34 matrix)
         {
+            if (template == null || matrix == null) return null;
+            NcNode copy = this.InsertBough(template);
+            if (copy == null) return null;
+            Matrix34 parent = this.ComputeGlobalMatrix();
+            copy.Movements.Add(new NcMovementMatrix(parent == null ? matrix : matrix * Matrix34.Invert(parent)));
+            copy.mMatrix = null;
+            return copy;
+        }
+
+        /// <summary>
+        /// Hängt eine Kopie des Vorlageknotens längs ray an (x der Vorlage auf ray, um angle um x gedreht).
+        /// </summary>
+        public NcNode PlaceTemplateNode(bool withBeams, NcNode template, RayXYZ ray, double angle)
+        {
+            if (ray == null || ray.Dir.Length < 1e-9) return null;
+            return PlaceTemplateNode(withBeams, template, Matrix34.RotationX(angle) * Matrix34.FromTwoPoints(ray.Org, ray.End));
+        }
+
+        /// <summary>
+        /// Sägt den Balken an plane ab (was auf der dem Balken abgewandten Seite liegt), die Ebene um
+        /// offset nach außen verschoben; point ist das Balkenende dort.
+        /// </summary>
+        public bool BeamTrimOnPlane(Vector3 point, PlanePN plane, double offset)
+        {
+            double l, w, h;
+            Matrix34 box;
+            if (plane == null || !GetBeamBox(true, out l, out w, out h, out box)) return false;
+            Vector3 normal = plane.Normal;
+            if (Vector3.DotProduct(box.Origin - plane.Point, normal) > 0.0) normal = normal * -1.0;
+            return Brivelin.CyNcStruct.CAM.CncSaws.CNC_PlaceSaw(this, plane.Point + normal, new PlanePN(plane.Point, normal), null, offset) != null;
+        }
+
+        /// <summary>
+        /// Platte: die Kontur contour (in x, y von matrix) um thickness in Richtung direction gezogen.
+        /// </summary>
+        public NcNode CreateSlabNode(bool withBeams, string name, Matrix34 matrix, Poly2 contour, Vector3 direction, double thickness, int matID)
+        {
+            try
+            {
+                NcNode node = new NcNode(this);
+                node.Name = name;
+                node.MaterialID = matID;
+                node.Movements.Add(new NcMovementMatrix(matrix));
+                Vector3 dir = Vector3.Normalize(direction);
+                SolidSlab slab = new SolidSlab(node, name, null, null, null, null, new NcParaCollection(), new NcParaCollection());
+                slab.Parameter[0].mVal.dVal = thickness;
+                slab.Parameter[1].mVal.dVal = dir.x;
+                slab.Parameter[2].mVal.dVal = dir.y;
+                slab.Parameter[3].mVal.dVal = dir.z;
+                slab.MaterialID = matID;
+                slab.SetBottomPolyKoords(contour);
+                node.Solids.Add(slab);
+                return this.AddClient(node);
+            }
+            catch (Exception LogE)
+            {
+                Logging.Log(this, LogE.StackTrace);
+            }
+            return null;
+        }
+
+        /// <returns>Mitte des Querschnitts (y, z) von der Achse aus, als Ausdrücke der Knotenparameter.</returns>
+        private static string[] PostureOffset(eAxisPosture posture)
+        {
+            string halfW = "&" + Grammar.WDT + "*0.5", halfH = "&" + Grammar.HGT + "*0.5";
             switch (posture)
             {
-                case eAxisPosture.eYPos: return new Vector3(0.0, 0.0, -0.5 * height);
+                case eAxisPosture.eYPos: return new string[] { "0", "0-" + halfH };
                 case eAxisPosture.eYNeg:
-                case eAxisPosture.XL: return new Vector3(0.0, 0.0, 0.5 * height);
-                case eAxisPosture.eZPos: return new Vector3(0.0, 0.5 * width, -0.5 * height);
-                case eAxisPosture.eZNeg: return new Vector3(0.0, -0.5 * width, -0.5 * height);
-                default: return new Vector3(0.0, 0.0, 0.0);
+                case eAxisPosture.XL: return new string[] { "0", halfH };
+                case eAxisPosture.eZPos: return new string[] { halfW, "0-" + halfH };
+                case eAxisPosture.eZNeg: return new string[] { "0-" + halfW, "0-" + halfH };
+                case eAxisPosture.WYPosUpBinde: return new string[] { halfW, halfH };
+                case eAxisPosture.WYNegUpBinde: return new string[] { "0-" + halfW, halfH };
+                default: return new string[] { "0", "0" };
             }
         }
 
