@@ -6,19 +6,16 @@ using Brivelin.DalraVel;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Licensing;
-using Brivelin.CyGUI.Dialogs;
 using Brivelin.CyGUI.Base;
 using Brivelin.PrilaZo;
 using Brivelin.CyAEC;
 using DraraLio;
-using DraraLio.FemUtils;
 using DraraLio.FVM;
 
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.PlugIns.PsiTherm.Elements.Text;
 using Brivelin.PlugIns.PsiTherm.Forms;
 
-using Glaserdiagramm;
 using Brivelin.PlugIns.PsiTherm.Forms.FuExport;
 
 using Application = Brivelin.CyCore.Application;

@@ -10,9 +10,7 @@ using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.PlugIns.PsiTherm.Mesh;
 using Brivelin.PlugIns.PsiTherm.Printout;
 using MeltaBex;
-using Glaserdiagramm;
 using DraraLio;
-using DraraLio.DTO;
 using DraraLio.FVM;
 
 namespace Brivelin.PlugIns.PsiTherm.Forms

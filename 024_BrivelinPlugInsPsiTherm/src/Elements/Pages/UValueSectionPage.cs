@@ -13,13 +13,11 @@ using Brivelin.CyGUI.Controls;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
-using Brivelin.CyCore.Plugins;
 using Brivelin.CyCore.Tools;
 using Brivelin.PlugIns.PsiTherm.Forms;
 using Brivelin.CyCore.Measurement;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 using Brivelin.PlugIns.PsiTherm.Elements.Tools;
-using Glaserdiagramm;
 using Application = Brivelin.CyCore.Application;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements.Pages

@@ -10,12 +10,9 @@ using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
-using Brivelin.CyCore.Camera;
-using Brivelin.CyCore.Rendering.Lines;
 using Brivelin.CyCore.Text;
 using Brivelin.PrilaZo.Windows.Forms;
 using Brivelin.PlugIns.PsiTherm.Elements.Text;
-using Brivelin.CyCore.Serialization.Xml;
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Application = Brivelin.CyCore.Application;
 
@@ -244,7 +241,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 			}
 			catch (Exception ex)
 			{
-				CyUtil.Logging.Log(this, ex.StackTrace, CyUtil.LoggingType.Error);
+				Brivelin.PrilaZo.Logging.Log(this, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
 				// On any error the partial input is discarded and the tool is cancelled.
 				Reset();
 				return Result.Cancel;
