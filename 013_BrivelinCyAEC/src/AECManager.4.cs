@@ -55,7 +55,7 @@ namespace Brivelin.CyAEC {
           AECManager.BearersClipExecution(pEnv, walls, bearers, roofs, true);
 
           BaseObjectCollList bearersToClip  = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
-          AECManager.BearersClipExecution(pEnv, bearersToClip, null, null, null, null, false, true);
+          AECManager.strikeThroughObjects(pEnv, bearersToClip, null, null, null, null, false, true);
         }
       }
       else
@@ -274,7 +274,7 @@ namespace Brivelin.CyAEC {
           AECManager.BearersClipExecution(pEnv, walls, bearers, roofs, true);
 
           BaseObjectCollList bearersToClip  = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
-          AECManager.BearersClipExecution(pEnv, bearersToClip, null, null, null, null, false, true);
+          AECManager.strikeThroughObjects(pEnv, bearersToClip, null, null, null, null, false, true);
         }
       }
       else
@@ -434,7 +434,7 @@ namespace Brivelin.CyAEC {
         if (Settings.Diverse.AutoWallClipping == true)
 	      {
           BaseObjectCollList  storeyFloors    = pEnv.GetObjects(ObjectSearchScope.GivenObject, pStory, typeof(CyAEC.Elements.BaseFloor));
-          AECManager.BearersClipExecution(pEnv, storeyFloors, null, null, null, roofs, false, true);
+          AECManager.strikeThroughObjects(pEnv, storeyFloors, null, null, null, roofs, false, true);
 	      }
       }
 
@@ -549,7 +549,7 @@ namespace Brivelin.CyAEC {
       if (pBearer.Props.WallType == WallType.UpstandBeam)
       {
         BaseObjectCollList            bearerToClip        = pEnv.GetObjects(ObjectSearchScope.GivenObject, story, typeof(CyAEC.Elements.BaseFloor));
-        AECManager.BearersClipExecution(pEnv, bearerToClip, componentToSetSolid, null, null, null, false, true);
+        AECManager.strikeThroughObjects(pEnv, bearerToClip, componentToSetSolid, null, null, null, false, true);
       }
 
       BaseObjectCollList              roofs               = pEnv.GetObjects(ObjectSearchScope.Document, null, typeof(CyAEC.Elements.BaseRoof), true);
@@ -587,7 +587,7 @@ namespace Brivelin.CyAEC {
       BaseObjectCollList floorsList   = pEnv.GetObjects(ObjectSearchScope.GivenObject, story, typeof(CyAEC.Elements.BaseFloor));
 
       // do the process
-      AECManager.BearersClipExecution(pEnv, floorsList, bearers, chimneys, supportsList, roofsInDoc, true, true);
+      AECManager.strikeThroughObjects(pEnv, floorsList, bearers, chimneys, supportsList, roofsInDoc, true, true);
     }
 
 

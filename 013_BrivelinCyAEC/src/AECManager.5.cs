@@ -134,15 +134,15 @@ namespace Brivelin.CyAEC
             if (roofList == null) return;
             BaseObjectCollList chimneyList = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseChimney));
             var wallObjList = new BaseObjectCollList();
-            ClipWalls(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, wallObjList);
+            CollectWallsToClip(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, wallObjList);
             BaseObjectCollList ceilingList = ClipCeilings(env, ObjectSearchScope.Document, null, true);
             BaseObjectCollList bearerList = ClipBearers(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList);
             BaseObjectCollList upstandBeamList = GetWalls(env, ObjectSearchScope.Document, null, WallType.UpstandBeam);
             BaseObjectCollList underBeamList = GetWalls(env, ObjectSearchScope.Document, null, WallType.UnderBeam);
             var supportObjList = new BaseObjectCollList();
-            ClipSupports(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, supportObjList);
+            collectIntersectingSupports(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, supportObjList);
             var spaceObjList = new BaseObjectCollList();
-            ClipSpaces(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, spaceObjList);
+            ClipRooms(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, spaceObjList);
             BaseObjectCollList roofWindowList = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoofWindow));
             // The given roof is collected with the others first, so walls, ceilings, bearers,
             // supports and spaces touched by it are found, and only then is it left out of the
@@ -155,12 +155,12 @@ namespace Brivelin.CyAEC
             ClipBeams(env, underBeamList, roofList, true);
             ClipCeilings(env, ceilingList, null, roofList, chimneyList, true);
             ClipBearers(env, bearerList, upstandBeamList, chimneyList, supportObjList, roofList, true, true);
-            ClipWalls(env, wallObjList, ceilingList, roofList, true);
-            ClipSpaces(env, spaceObjList, ceilingList, roofList, supportObjList, chimneyList, true);
+            ClipCeilingDelegate(env, wallObjList, ceilingList, roofList, true);
+            ClipRooms(env, spaceObjList, ceilingList, roofList, supportObjList, chimneyList, true);
             // Dependent spaces are taken from the clipped spaces, so this must run after the first
             // ClipSpaces call.
-            BaseObjectCollList subSpaceList = GetDependentSpaces(env, spaceObjList);
-            ClipSpaces(env, subSpaceList, ceilingList, roofWindowList, chimneyList, supportObjList, roofList, true);
+            BaseObjectCollList subSpaceList = GetRoofClippedCladdings(env, spaceObjList);
+            ClipInternalCladdings(env, subSpaceList, ceilingList, roofWindowList, chimneyList, supportObjList, roofList, true);
         }
 
         /// <summary>
@@ -176,29 +176,29 @@ namespace Brivelin.CyAEC
 
             BaseObjectCollList roofList = env.GetObjects(ObjectSearchScope.Document, null, typeof (BaseRoof), true);
             var wallObjList = new BaseObjectCollList();
-            ClipWalls(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, wallObjList);
+            CollectWallsToClip(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, wallObjList);
             var ceilingObjList = new BaseObjectCollList();
             ClipCeilings(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, ceilingObjList);
             BaseObjectCollList bearerList = ClipBearers(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList);
             var supportObjList = new BaseObjectCollList();
-            ClipSupports(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, supportObjList);
+            collectIntersectingSupports(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, supportObjList);
             BaseObjectCollList underBeamList = GetWalls(env, ObjectSearchScope.Document, null, WallType.UnderBeam);
             var spaceObjList = new BaseObjectCollList();
-            ClipSpaces(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, spaceObjList);
+            ClipRooms(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, spaceObjList);
             BaseObjectCollList openingList = env.GetObjects(ObjectSearchScope.Document, null, typeof (BaseRoofWindow));
             BaseObjectCollList chimneyList = env.GetObjects(ObjectSearchScope.Document, null, typeof (BaseChimney));
 
             // Unlike the roof overload with a roof argument, geometry is not rebuilt here, and the
             // elements are clipped without geometry update after the spaces.
             ClipRoofs(env, roofList, false);
-            ClipSpaces(env, spaceObjList, ceilingObjList, roofList, supportObjList, chimneyList, true);
-            BaseObjectCollList subSpaceList = GetDependentSpaces(env, spaceObjList);
-            ClipSpaces(env, subSpaceList, ceilingObjList, openingList, chimneyList, supportObjList, roofList, true);
+            ClipRooms(env, spaceObjList, ceilingObjList, roofList, supportObjList, chimneyList, true);
+            BaseObjectCollList subSpaceList = GetRoofClippedCladdings(env, spaceObjList);
+            ClipInternalCladdings(env, subSpaceList, ceilingObjList, openingList, chimneyList, supportObjList, roofList, true);
             // Chimneys are not passed here, so ceilings are clipped against roofs only.
             ClipCeilings(env, ceilingObjList, null, roofList, null, false);
-            ClipSupports(env, supportObjList, roofList, null, false);
+            strikeThroughSupport(env, supportObjList, roofList, null, false);
             ClipBearers(env, bearerList, null, null, null, roofList, false, true);
-            ClipWalls(env, wallObjList, null, roofList, false);
+            ClipCeilingDelegate(env, wallObjList, null, roofList, false);
             ClipBeams(env, underBeamList, roofList, false);
         }
 
@@ -482,21 +482,21 @@ namespace Brivelin.CyAEC
             var wallObjList = new BaseObjectCollList();
             // Walls, supports and spaces are searched only in the ceiling's story, while openings,
             // roofs and chimneys are searched in the whole document.
-            ClipWalls(env, ObjectSearchScope.GivenObject, story, ClipObjectType.Ceiling, ceilingObjList, wallObjList);
+            CollectWallsToClip(env, ObjectSearchScope.GivenObject, story, ClipObjectType.Ceiling, ceilingObjList, wallObjList);
             var supportObjList = new BaseObjectCollList();
-            ClipSupports(env, ObjectSearchScope.GivenObject, story, ClipObjectType.Ceiling, ceilingObjList, supportObjList);
+            collectIntersectingSupports(env, ObjectSearchScope.GivenObject, story, ClipObjectType.Ceiling, ceilingObjList, supportObjList);
             var spaceObjList = new BaseObjectCollList();
-            ClipSpaces(env, ObjectSearchScope.GivenObject, story, ClipObjectType.Ceiling, ceilingObjList, spaceObjList);
+            ClipRooms(env, ObjectSearchScope.GivenObject, story, ClipObjectType.Ceiling, ceilingObjList, spaceObjList);
             BaseObjectCollList openingList = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoofWindow));
 
             // process ceiling stuff
             ClipCeilings(env, ceilingObjList, openingObjList, roofObjList, chimneyObjList, false); // ceiling
-            ClipWalls(env, wallObjList, ceilingObjList, null, false); // wall
-            ClipSupports(env, supportObjList, null, ceilingObjList, false); //support
+            ClipCeilingDelegate(env, wallObjList, ceilingObjList, null, false); // wall
+            strikeThroughSupport(env, supportObjList, null, ceilingObjList, false); //support
             // process objects to be modified concerning ceiling clipping 
-            ClipSpaces(env, spaceObjList, ceilingObjList, roofObjList, supportObjList, chimneyObjList, true);
-            BaseObjectCollList subSpaceList = GetDependentSpaces(env, spaceObjList);
-            ClipSpaces(env, subSpaceList, ceilingObjList, openingList, chimneyObjList, supportObjList, roofObjList, true);
+            ClipRooms(env, spaceObjList, ceilingObjList, roofObjList, supportObjList, chimneyObjList, true);
+            BaseObjectCollList subSpaceList = GetRoofClippedCladdings(env, spaceObjList);
+            ClipInternalCladdings(env, subSpaceList, ceilingObjList, openingList, chimneyObjList, supportObjList, roofObjList, true);
         }
 
         /// <summary>
@@ -526,7 +526,7 @@ namespace Brivelin.CyAEC
             ceilingObjList.Clear();
             ceilingObjList = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseCeiling));
             // Walls come from the current story, not from the story found above.
-            ClipWalls(env, wallList, ceilingObjList, roofObjList, true);
+            ClipCeilingDelegate(env, wallList, ceilingObjList, roofObjList, true);
         }
 
         /// <summary>
