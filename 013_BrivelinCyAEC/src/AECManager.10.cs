@@ -105,7 +105,7 @@ namespace Brivelin.CyAEC
             }
           // The previous state is kept so that the finally block restores it even if cleanup
           // throws.
-          bool previousState = AECManager.L(environment);
+          bool previousState = environment.RebuildMode;
           try
             {
 
@@ -275,7 +275,7 @@ namespace Brivelin.CyAEC
                   }
                 }
               }
-            AECManager.L(environment, (BStory)null);
+            environment.ChangedStory = null;
 
             if (environment.Terrain.TerrainObject != null)
               {
@@ -288,11 +288,11 @@ namespace Brivelin.CyAEC
               }
             // The change handler is attached only after cleanup, so the removals made above do not
             // reach it.
-            e.Document.DocumentBaseObjectModified += new Brivelin.CyCore.Document.DocumentBaseObjectEventHandler(AR.OnDocumentBaseObjectChanged);
+            e.Document.DocumentBaseObjectModified += new Brivelin.CyCore.Document.DocumentBaseObjectEventHandler(OnDocumentBaseObjectChanged);
             }
           finally
             {
-            AECManager.L(environment, previousState);
+            environment.RebuildMode = previousState;
             }
 
           // Terrain validation runs after the previous state has been restored.

@@ -467,6 +467,14 @@ namespace Brivelin.CyAEC {
     /// <summary>
     /// Returns only bearers whose wall type equals pWallType; an empty list if none match.
     /// </summary>
+    /// <summary>
+    /// All bearers in the scope (pRecursive as for GetObjects).
+    /// </summary>
+    private static BaseObjectCollList GetBearers(CyAEC.Model.BEnvironment pEnv, ObjectSearchScope pSearchScope, BaseObject pParent, bool pRecursive)
+    {
+      return pEnv.GetObjects(pSearchScope, pParent, typeof(CyAEC.Elements.BaseBearer), pRecursive);
+    }
+
     private static BaseObjectCollList GetBearers(CyAEC.Model.BEnvironment pEnv, ObjectSearchScope pSearchScope, BaseObject pParent, WallType pWallType)
     {
       BaseObjectCollList          bearers             = new BaseObjectCollList();

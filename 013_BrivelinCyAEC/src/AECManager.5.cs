@@ -73,13 +73,13 @@ namespace Brivelin.CyAEC
                     foreach (BaseRoof roof in roofList)
                     {
                         if (cZ < roof.GetLevelZ() + roof.Roof.Min.z) continue;
-                        Solid solid = CreateSolid(env, roof, eRoofSolidTyp.AboveConstructionLayer, true, false, false);
+                        Solid solid = GetRoofSolid(env, roof, eRoofSolidTyp.AboveConstructionLayer, true, false, false);
                         foreach (Solid s in ceiling.Solids)
                         {
                             // The roof solid is cloned for each test so the intersection does not
                             // alter it; one touching ceiling solid is enough to add the roof.
                             if (s.Intersectioned((Solid) solid.Clone()).IsEmpty) continue;
-                            Add(roofObjList, roof);
+                            AddUniqueItemsToList(roofObjList, roof);
                             break;
                         }
                     }
@@ -102,9 +102,9 @@ namespace Brivelin.CyAEC
                     foreach (BaseRoof roof in roofList)
                     {
                         if (cHe < roof.GetLevelZ() + roof.RoofCladdingBottom.Min.z) continue;
-                        Solid solid = CreateSolid(env, roof, eRoofSolidTyp.AboveConstructionLayer, true, false, false);
+                        Solid solid = GetRoofSolid(env, roof, eRoofSolidTyp.AboveConstructionLayer, true, false, false);
                         if (support.HullSolid.Intersectioned((Solid) solid.Clone()).IsEmpty) continue;
-                        Add(roofObjList, roof);
+                        AddUniqueItemsToList(roofObjList, roof);
                     }
                     break;
                 case ClipObjectType.Wall:
@@ -115,9 +115,9 @@ namespace Brivelin.CyAEC
                         // UpperLevel is compared directly with the roof's lowest z, without a foil
                         // offset as for ceilings and supports.
                         if (wall.UpperLevel < roof.GetLevelZ() + roof.Roof.Min.z) continue;
-                        Solid solid = CreateSolid(env, roof, eRoofSolidTyp.AboveConstructionLayer, true, false, false);
+                        Solid solid = GetRoofSolid(env, roof, eRoofSolidTyp.AboveConstructionLayer, true, false, false);
                         if (wall.HullSolid.Intersectioned((Solid)solid.Clone()).IsEmpty) continue;
-                        Add(roofObjList, roof);
+                        AddUniqueItemsToList(roofObjList, roof);
                     }
                     break;
             }
@@ -137,8 +137,8 @@ namespace Brivelin.CyAEC
             CollectWallsToClip(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, wallObjList);
             BaseObjectCollList ceilingList = ClipCeilings(env, ObjectSearchScope.Document, null, true);
             BaseObjectCollList bearerList = ClipBearers(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList);
-            BaseObjectCollList upstandBeamList = GetWalls(env, ObjectSearchScope.Document, null, WallType.UpstandBeam);
-            BaseObjectCollList underBeamList = GetWalls(env, ObjectSearchScope.Document, null, WallType.UnderBeam);
+            BaseObjectCollList upstandBeamList = GetBearers(env, ObjectSearchScope.Document, null, WallType.UpstandBeam);
+            BaseObjectCollList underBeamList = GetBearers(env, ObjectSearchScope.Document, null, WallType.UnderBeam);
             var supportObjList = new BaseObjectCollList();
             collectIntersectingSupports(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, supportObjList);
             var spaceObjList = new BaseObjectCollList();
@@ -152,7 +152,7 @@ namespace Brivelin.CyAEC
             // Roofs are rebuilt and cut first, because the beams, ceilings, bearers, walls and
             // spaces after this are clipped against the roof solids it produces.
             ClipRoofs(env, roofList, false);
-            ClipBeams(env, underBeamList, roofList, true);
+            ClipBearers(env, underBeamList, roofList, true);
             ClipCeilings(env, ceilingList, null, roofList, chimneyList, true);
             ClipBearers(env, bearerList, upstandBeamList, chimneyList, supportObjList, roofList, true, true);
             ClipCeilingDelegate(env, wallObjList, ceilingList, roofList, true);
@@ -182,7 +182,7 @@ namespace Brivelin.CyAEC
             BaseObjectCollList bearerList = ClipBearers(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList);
             var supportObjList = new BaseObjectCollList();
             collectIntersectingSupports(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, supportObjList);
-            BaseObjectCollList underBeamList = GetWalls(env, ObjectSearchScope.Document, null, WallType.UnderBeam);
+            BaseObjectCollList underBeamList = GetBearers(env, ObjectSearchScope.Document, null, WallType.UnderBeam);
             var spaceObjList = new BaseObjectCollList();
             ClipRooms(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, spaceObjList);
             BaseObjectCollList openingList = env.GetObjects(ObjectSearchScope.Document, null, typeof (BaseRoofWindow));
@@ -199,7 +199,7 @@ namespace Brivelin.CyAEC
             strikeThroughSupport(env, supportObjList, roofList, null, false);
             ClipBearers(env, bearerList, null, null, null, roofList, false, true);
             ClipCeilingDelegate(env, wallObjList, null, roofList, false);
-            ClipBeams(env, underBeamList, roofList, false);
+            ClipBearers(env, underBeamList, roofList, false);
         }
 
         /// <summary>
@@ -419,7 +419,7 @@ namespace Brivelin.CyAEC
                 {
                     // One list of clipping bodies holds roof, chimney and opening solids, and each
                     // ceiling is clipped against all of them at once.
-                    int cIndex = solidList.Add(CreateSolid(env, roof, eRoofSolidTyp.AboveConstructionLayer, true, false, false));
+                    int cIndex = solidList.Add(GetRoofSolid(env, roof, eRoofSolidTyp.AboveConstructionLayer, true, false, false));
                 }
             }
             if (chimneyList != null)

@@ -203,7 +203,7 @@ namespace Brivelin.CyAEC
                     SolidCollList roofSolids = new SolidCollList();
                     foreach (BaseRoof r in intersectingRoof)
                     {
-                        int i = roofSolids.Add(AECManager.GetRoofSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
+                        int i = roofSolids.Add(AECManager.GetRoofSolid(env, r, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
                     }
                     analyzeSolids.AddRange(roofSolids);
                 }
@@ -375,7 +375,7 @@ namespace Brivelin.CyAEC
                             // roof cladding.
                             if ((storey.Level + s.Height) >= (r.GetLevelZ() + r.RoofCladdingBottom.Min.z))
                             {
-                                Solid sRoof = AECManager.GetRoofSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
+                                Solid sRoof = AECManager.GetRoofSolid(env, r, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
                                 // A clone of the roof solid is intersected, so the solid returned
                                 // by GetSolid is not altered by the test.
                                 if (!(s.HullSolid.Intersectioned((Solid)sRoof.Clone())).IsEmpty)
@@ -429,7 +429,7 @@ namespace Brivelin.CyAEC
             {
                 foreach (BaseRoof r in intersectingRoof)
                 {
-                    int i = toClipRoof.Add(AECManager.GetRoofSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
+                    int i = toClipRoof.Add(AECManager.GetRoofSolid(env, r, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
                 }
             }
             if (intersectingCeilings != null)

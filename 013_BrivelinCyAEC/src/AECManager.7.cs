@@ -530,8 +530,8 @@ namespace Brivelin.CyAEC
             {
                 // Roof solids are computed only when the document has roofs. Otherwise both stay
                 // null and no roof solids are used.
-                solidsToClipAgainst = GetRoofSolidsCollFromDocument(environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, true);
-                roofSolids = GetRoofSolidsCollFromDocument(environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, true, true, true);
+                solidsToClipAgainst = GetRoofSolid(environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, true);
+                roofSolids = GetRoofSolid(environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, true, true, true);
             }
             ClipInternalCladdings(environment, internalCladdingColl, clippingCeilingsOb, externalCladdingsOb, list, chimList, solidsToClipAgainst, roofSolids);
         }

@@ -592,7 +592,7 @@ namespace Brivelin.CyAEC
             }
 
             // Every item must be a BaseInternalCladding, since the cast throws otherwise.
-            foreach (BaseCladding cladding in pInnerCladdingColl)
+            foreach (BaseInternalCladding cladding in pInnerCladdingColl)
             {
                 BaseInternalCladding innerCladding = (BaseInternalCladding)cladding;
 
@@ -633,7 +633,7 @@ namespace Brivelin.CyAEC
             // holds depend on the cladding's story.
             SolidCollList collSolidTotal = new SolidCollList();
 
-            foreach (BaseCladding innerCladding in pInnerCladdings)
+            foreach (BaseInternalCladding innerCladding in pInnerCladdings)
             {
 
                 BaseInternalCladding t = (BaseInternalCladding)innerCladding;
@@ -658,7 +658,7 @@ namespace Brivelin.CyAEC
                 // without a null check.
                 if (pCeilingList != null)
                 {
-                    foreach (BaseCladding c in pCeilingList)
+                    foreach (BaseInternalCladding c in pCeilingList)
                     {
                         BaseCeiling ceiling = (BaseCeiling)c;
                         BStory s = GetStoryFromFoil(ceiling.Document, ceiling.Foil);

@@ -62,18 +62,18 @@ namespace Brivelin.CyAEC
 
       // Order matters: walls are processed before floors, bearers, supports and rooms, and the
       // auxiliary room list is built only after the main rooms have been updated.
-      TransferExtentsToWswpAndWsrp(Environment, PllBWallList, PllCwmzList, PllBRoofList, true);
-      TransferExtentsToWsrp(Environment, PllCwmzList, null, PllBRoofList, PllChimneyList, true);
-      TransferExtentsToWswpAndWsrp(Environment, PllBFloorList, PllBearerList, PllChimneyList, PllSupportList, PllBRoofList, true, true);
-      TransferExtentsToWswpAndWsrp(Environment, PllBearerList, PllBRoofList, true);
-      TransferExtentsToWsrp(Environment, PllSupportList, PllBRoofList, PllCwmzList, true);
-      TransferExtentsToWswpAndWsrp(Environment, PllERoomsList, PllCwmzList, PllBRoofList, PllSupportList, PllChimneyList, true);
+      ClipCeilingDelegate(Environment, PllBWallList, PllCwmzList, PllBRoofList, true);
+      ClipCeilings(Environment, PllCwmzList, null, PllBRoofList, PllChimneyList, true);
+      strikeThroughObjects(Environment, PllBFloorList, PllBearerList, PllChimneyList, PllSupportList, PllBRoofList, true, true);
+      ClipBearers(Environment, PllBearerList, PllBRoofList, true);
+      strikeThroughSupport(Environment, PllSupportList, PllBRoofList, PllCwmzList, true);
+      ClipRooms(Environment, PllERoomsList, PllCwmzList, PllBRoofList, PllSupportList, PllChimneyList, true);
 
       // The auxiliary rooms are derived from the room list just updated, and they are additionally
       // trimmed against roof windows.
       BaseObjectCollList PllAuxERoomsList = GetAuxERoomsListForUpdateExtentsModell(Environment, PllERoomsList);
 
-      TransferExtentsToWswpAndWsrp(Environment, PllAuxERoomsList, PllCwmzList, PllRoofWindList, PllChimneyList, PllSupportList, PllBRoofList, true);
+      strikeThroughObjects(Environment, PllAuxERoomsList, PllCwmzList, PllRoofWindList, PllChimneyList, PllSupportList, PllBRoofList, true);
     }
 
     /// <summary>
@@ -132,8 +132,8 @@ namespace Brivelin.CyAEC
       BaseObjectCollList PllERoomsList   = Environment.GetObjects(ObjectSearchScope.Document, null, typeof(BRoom));
       BaseObjectCollList PllRoofWindList = Environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoofWindow));
 
-      CutObjectsWithRoofSolids(Environment, PllObjToCutList, PllCeilingList, PllBChimneyList, PllSolAboveConstrLayerList);
-      CutObjectsWithRoofSolids(Environment, PllBearerWallList, PllBFloorList, PllBChimneyList, PllSupportList, PllSolAboveConstrLayerList);
+      ClipCeilingsAgainstBearersAndChimneys(Environment, PllObjToCutList, PllCeilingList, PllBChimneyList, PllSolAboveConstrLayerList);
+      ClipFloors(Environment, PllBearerWallList, PllBFloorList, PllBChimneyList, PllSupportList, PllSolAboveConstrLayerList);
       // Runs after walls and bearers have been cut, so the roof solids are recalculated from the
       // updated elements before ceilings and rooms are cut with them.
       RecalcRoofSolids(Environment, PllBRoofList, false);
