@@ -110,7 +110,7 @@ namespace Brivelin.CyAEC
                     BaseObjectCollList refObjects = new BaseObjectCollList();
                     refObjects.Add(chim);
                     BaseObjectCollList objects = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true);
-                    BaseObjectCollList list4 = GetObjCollFromDocument(environment, ObjectSearchScope.Document, null, true);
+                    BaseObjectCollList list4 = GetBearers(environment, ObjectSearchScope.Document, null, true);
                     BaseObjectCollList ceilingList = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseFloor));
                     BaseObjectCollList chims = new BaseObjectCollList();
                     // The rooms touched by the chimney are gathered first. Steps that follow rely
@@ -222,8 +222,8 @@ namespace Brivelin.CyAEC
                     // The chimney being edited is removed from the list of other chimneys, so it
                     // is not used as a clipping solid for itself.
                     solidsToClipAgainst.Remove(chim);
-                    BaseObjectCollList roomsClippedByRoofs = GetObjCollFromDocument(environment, ObjectSearchScope.Document, null, true);
-                    BaseObjectCollList upstandBeams = GetObjCollFromDocument(environment, ObjectSearchScope.Document, null, WallType.UpstandBeam);
+                    BaseObjectCollList roomsClippedByRoofs = GetBearers(environment, ObjectSearchScope.Document, null, true);
+                    BaseObjectCollList upstandBeams = GetBearers(environment, ObjectSearchScope.Document, null, WallType.UpstandBeam);
                     BaseObjectCollList list5 = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseSupport));
                     BaseObjectCollList list6 = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true);
                     BaseObjectCollList list7 = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoofWindow));
