@@ -145,7 +145,7 @@ namespace Brivelin.CyAEC
                         }
                         catch (Exception exception)
                         {
-                            Logging.Log(null, Local._PP.L(0x80c), exception, LoggingType.Debug);
+                            Logging.Log(null, A.PP.L(0x80c), exception, LoggingType.Debug);
                             // When rebuilding fails, the cladding is skipped. It is neither
                             // clipped nor reinserted into the view.
                             continue;
@@ -291,7 +291,7 @@ namespace Brivelin.CyAEC
                                 // would never intersect a roof.
                                 if (room.VolumeSolid.IsEmpty)
                                 {
-                                    room.AddVolumeSolid();
+                                    room.CreateDependentObjects();
                                 }
                                 if (!room.VolumeSolid.Intersectioned((Solid) solid.Clone()).IsEmpty)
                                 {
@@ -374,7 +374,7 @@ namespace Brivelin.CyAEC
                         // The volume solid is rebuilt before clipping when take-offs are adjusted,
                         // so subtractions start from the unclipped room rather than from earlier
                         // results.
-                        room.AddVolumeSolid();
+                        room.CreateDependentObjects();
                     }
                     // Stays 0 when the room has no volume solid, so any non-zero volume afterwards
                     // counts as a change.
@@ -433,7 +433,7 @@ namespace Brivelin.CyAEC
                         }
                         catch (Exception exception)
                         {
-                            Logging.Log(null, Local._PP.L(0x7e3), exception.Message, LoggingType.Debug);
+                            Logging.Log(null, A.PP.L(0x7e3), exception.Message, LoggingType.Debug);
                         }
                     }
                     double num5 = room.VolumeSolid.Volume();
@@ -499,7 +499,7 @@ namespace Brivelin.CyAEC
                 {
                     if (room.Cladding == null)
                     {
-                        room.AddInternalCladding();
+                        room.CreateCladding();
                     }
                     // AddInternalCladding may still leave Cladding null, so the result is checked
                     // before it is listed.
@@ -510,7 +510,7 @@ namespace Brivelin.CyAEC
                 }
                 else if (room.Cladding != null)
                 {
-                    room.RemoveInternalCladding();
+                    room.RemoveCladding();
                 }
             }
             return list;

@@ -658,7 +658,7 @@ namespace Brivelin.CyAEC
                 // without a null check.
                 if (pCeilingList != null)
                 {
-                    foreach (BaseInternalCladding c in pCeilingList)
+                    foreach (BaseCeiling c in pCeilingList)
                     {
                         BaseCeiling ceiling = (BaseCeiling)c;
                         BStory s = GetStoryFromFoil(ceiling.Document, ceiling.Foil);

@@ -150,7 +150,7 @@ namespace Brivelin.CyAEC
         {
           if (ERoom.Cladding == null)
           {
-            ERoom.AddCladding();
+            ERoom.CreateCladding();
           }
           PllERoomCladdingsList.Add(ERoom.Cladding);
         }

@@ -538,6 +538,20 @@ namespace Brivelin.CyAEC.Model
 		}
 
 
+		// A terrain element or shaper inserted or removed: the terrain object is built again with
+		// (or without) it.
+		internal void SetTerrainObject(Brivelin.CyCore.BaseObject element)
+		{
+			if (terrain != null && terrain.TerrainObject != null)
+				terrain.TerrainObject.Rebuild(false);
+		}
+
+		internal void ClearTerrainObject(Brivelin.CyCore.BaseObject element)
+		{
+			SetTerrainObject(element);
+		}
+
+
 		// get/set RebuildMode: the AEC manager's updates keep it and set it back when they are done
 		public bool RebuildMode { get; set; }
 
