@@ -966,6 +966,9 @@ namespace Brivelin.CyAEC.Model
         /// <summary>
         /// Throws on null. Each segment is tagged with this room and replaces any earlier tag.
         /// </summary>
+        // stand-in: the message is in no file; it holds its own name.
+        private const string strRoomIsNoClosedShape = "strRoomIsNoClosedShape";
+
         internal void AfterSetSegments(WallSegmentList segments)
         {
             if (segments == null) throw new BaseArgumentNullException(strRoomIsNoClosedShape);

@@ -2624,30 +2624,30 @@ namespace Brivelin.CyAEC.Model
 					} 
 					else
 					{
-					   roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.roomTextModel);
+					   roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.RoomTextProperties);
 					}
 					deletedRoomTexts.RemoveAt(0);
 				}
 				else
 				{
-					roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.roomTextModel);
+					roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.RoomTextProperties);
 				}
 			}
 			else
 			{
-				roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.roomTextModel);
+				roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.RoomTextProperties);
 			}
 
 			//Create a new Floor for every Room otherwise 
 			//this will conduce to errors when intersecting walls
-			room.ConstructRoomFloor (currentFoil, false, segmentList);
+			room.OnNewRoomSet (currentFoil, false, segmentList);
 			Document.Insert (room.Floor, currentFoil, Document.UndoMode.None);
 
 			AddRoom (room, CurrentFoil, Document.UndoMode.None);
 			UpdateWallSegmentsWithCurrentRoomRefs (room, segmentList);
 
 			AECManagerEventArgs args = new AECManagerEventArgs (room, null);
-			AECManager.OnAddedRoom (args);
+			AECManager.InvokeOneRoomCreated (args);
 
 			return room;
 		}
