@@ -600,7 +600,7 @@ namespace Brivelin.CyAEC.Materials
                     AECMaterial current = (AECMaterial)enumerator1.Current;
                     // A name matches either without regard to case, or exactly (case-sensitive)
                     // with the user-material prefix added.
-                    string str = AECMaterialDatabase.UserMaterialPrefix + name;
+                    string str = AECMaterialDatabase.AddPrefix(name, true);
                     if (string.Compare(current.Name, name, true) == 0 || string.Compare(current.Name, str) == 0)
                         return current;
                 }

@@ -236,7 +236,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 				// A clockwise lake outline is turned counter-clockwise, so outerPoly always has
 				// one winding. The clone is reversed rather than properties.Poly, so the stored
 				// outline keeps its point order.
-				if( poly3.Winding == CompassOrientation.CW ) 
+				if( poly3.Winding == Brivelin.CyMath.Util.WindingRule.Clockwise ) 
 				{ 
 					// Reverting without this clone would flip the user's polygon inside the
 					// properties and change what is saved and edited.
