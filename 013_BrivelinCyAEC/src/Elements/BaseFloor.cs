@@ -936,7 +936,7 @@ namespace Brivelin.CyAEC.Elements
             if(newFloor == null) return;
 
             AECManagerEventArgs eventArgs = new AECManagerEventArgs(this, newFloor);
-            AECManager.FireAECManagerEvent(eventArgs);
+            AECManager.InvokeFloorAssignPropsFromExistingFloor(eventArgs);
 
 	        //do not set contour !!!
             Poly2 tempPoly = new Poly2(this.Contour);
