@@ -248,7 +248,7 @@ namespace Brivelin.CyAEC
             int ind1 = toClipObject.Add(obj);
             BaseObjectCollList intersectingSupport = env.GetObjects(ObjectSearchScope.GivenObject, st, typeof(BaseSupport));
             BaseObjectCollList intersectingChimneys = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseChimney));
-            BaseObjectCollList intersectingUpstandBearers = strikeThroughObjects(env, ObjectSearchScope.GivenObject, st, WallType.UpstandBeam);
+            BaseObjectCollList intersectingUpstandBearers = GetBearers(env, ObjectSearchScope.GivenObject, st, WallType.UpstandBeam);
 
             // Roofs are passed as null, so this floor is clipped only against bearers, chimneys,
             // supports and its room's walls. The contour is re-fitted to openings with walls
@@ -267,9 +267,9 @@ namespace Brivelin.CyAEC
             BStory st = GetStoryFromFoil(obj.Document, obj.Foil);
             BaseObjectCollList toClipObject = new BaseObjectCollList();
             toClipObject.Add(obj);
-            BaseObjectCollList intersectingSupport = strikeThroughObjects(env, ObjectSearchScope.GivenObject, st, true);
+            BaseObjectCollList intersectingSupport = GetBearers(env, ObjectSearchScope.GivenObject, st, true);
             BaseObjectCollList intersectingRoofs = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true);
-            BaseObjectCollList intersectingUpstandBearers = strikeThroughObjects(env, ObjectSearchScope.GivenObject, st, WallType.UpstandBeam);
+            BaseObjectCollList intersectingUpstandBearers = GetBearers(env, ObjectSearchScope.GivenObject, st, WallType.UpstandBeam);
             BaseObjectCollList intersectingChimneys = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseChimney));
             BaseObjectCollList intersectingSupports = env.GetObjects(ObjectSearchScope.GivenObject, st, typeof(BaseSupport));
             BaseObjectCollList intersectingRoofWindows = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoofWindow));
@@ -282,9 +282,9 @@ namespace Brivelin.CyAEC
             // In the second pass the floor's room is the object being worked on rather than the
             // floor itself.
             int i = inMagicRoom.Add(obj.Room);
-            strikeThroughObjects(env, inMagicRoom, intersectingSupport, intersectingRoofs, intersectingSupports, intersectingChimneys, true);
-            BaseObjectCollList carryOn = strikeThroughObjects(env, inMagicRoom);
-            strikeThroughObjects(env, carryOn, intersectingSupport, intersectingRoofWindows, intersectingChimneys, intersectingSupports, intersectingRoofs, true);
+            ClipRooms(env, inMagicRoom, intersectingSupport, intersectingRoofs, intersectingSupports, intersectingChimneys, true);
+            BaseObjectCollList carryOn = GetRoofClippedCladdings(env, inMagicRoom);
+            ClipInternalCladdings(env, carryOn, intersectingSupport, intersectingRoofWindows, intersectingChimneys, intersectingSupports, intersectingRoofs, true);
         }
         private static void strikeThroughStair(BEnvironment env, BaseStair obj)
         {
@@ -320,20 +320,20 @@ namespace Brivelin.CyAEC
             BaseObjectCollList interSecSupports = strikeThroughObjects(env, ObjectSearchScope.GivenObject, st, ClipObjectType.Support, toClipObject);
             BaseObjectCollList objects = new BaseObjectCollList();
             collectIntersectingObjects(env, ObjectSearchScope.GivenObject, st, ClipObjectType.Support, toClipObject, objects);
-            BaseObjectCollList intersectingUpstandBearers = strikeThroughObjects(env, ObjectSearchScope.GivenObject, st, WallType.UpstandBeam);
+            BaseObjectCollList intersectingUpstandBearers = GetBearers(env, ObjectSearchScope.GivenObject, st, WallType.UpstandBeam);
             BaseObjectCollList intersectingChimneys = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseChimney));
             BaseObjectCollList tmpObjs3 = new BaseObjectCollList();
             strikeThroughObjects(env, ObjectSearchScope.Document, null, ClipObjectType.Support, obj, tmpObjs3);
-            BaseObjectCollList carryOn2 = strikeThroughObjects(env, ObjectSearchScope.GivenObject, st, true);
+            BaseObjectCollList carryOn2 = GetBearers(env, ObjectSearchScope.GivenObject, st, true);
             BaseObjectCollList intersectingRoofWindows = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoofWindow));
 
             //raus
             strikeThroughObjects(env, interSecSupports, intersectingUpstandBearers, intersectingChimneys, sameStorySupports, tmpObjs3, true, true);
 
             //rein
-            strikeThroughObjects(env, objects, carryOn2, tmpObjs3, sameStorySupports, intersectingChimneys, true);
-            BaseObjectCollList carryOn3 = strikeThroughObjects(env, objects);
-            strikeThroughObjects(env, carryOn3, carryOn2, intersectingRoofWindows, intersectingChimneys, sameStorySupports, tmpObjs3, true);
+            ClipRooms(env, objects, carryOn2, tmpObjs3, sameStorySupports, intersectingChimneys, true);
+            BaseObjectCollList carryOn3 = GetRoofClippedCladdings(env, objects);
+            ClipInternalCladdings(env, carryOn3, carryOn2, intersectingRoofWindows, intersectingChimneys, sameStorySupports, tmpObjs3, true);
         }
 
 
@@ -465,7 +465,7 @@ namespace Brivelin.CyAEC
             int ind3 = toClipSup.Add(obj);
             BaseObjectCollList interSecSupports = new BaseObjectCollList();
             strikeThroughObjects(env, ObjectSearchScope.Document, null, ClipObjectType.Support, obj, interSecSupports);
-            BaseObjectCollList interSecCeilings = strikeThroughObjects(env, ObjectSearchScope.GivenObject, st, true);
+            BaseObjectCollList interSecCeilings = GetBearers(env, ObjectSearchScope.GivenObject, st, true);
             BaseObjectCollList interSecFloors = env.GetObjects(ObjectSearchScope.GivenObject, st, typeof(BaseFloor));
             BaseObjectCollList toStrike = new BaseObjectCollList();
             collectIntersectingObjects(env, ObjectSearchScope.GivenObject, st, ClipObjectType.Support, toClipSup, toStrike);
@@ -475,9 +475,9 @@ namespace Brivelin.CyAEC
             strikeThroughObjects(env, interSecFloors, null, null, toClipSup, null, false, true);
 
             //rein
-            strikeThroughObjects(env, toStrike, null, null, toClipSup, null, true);
-            BaseObjectCollList toStrike2 = strikeThroughObjects(env, toStrike);
-            strikeThroughObjects(env, toStrike2, null, null, null, toClipSup, null, false);
+            ClipRooms(env, toStrike, null, null, toClipSup, null, true);
+            BaseObjectCollList toStrike2 = GetRoofClippedCladdings(env, toStrike);
+            ClipInternalCladdings(env, toStrike2, null, null, null, toClipSup, null, false);
         }
 
         /// <summary>
