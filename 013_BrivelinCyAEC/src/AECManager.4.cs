@@ -52,9 +52,9 @@ namespace Brivelin.CyAEC {
           
           // The wall is clipped against the story's bearers and all roofs first; then the bearers
           // that clip against this wall are clipped.
-          AECManager.BearersClipExecution(pEnv, walls, bearers, roofs, true);
+          AECManager.ClipCeilingDelegate(pEnv, walls, bearers, roofs, true);
 
-          BaseObjectCollList bearersToClip  = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
+          BaseObjectCollList bearersToClip  = AECManager.strikeThroughObjects(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
           AECManager.strikeThroughObjects(pEnv, bearersToClip, null, null, null, null, false, true);
         }
       }
@@ -271,9 +271,9 @@ namespace Brivelin.CyAEC {
           BaseObjectCollList bearers        = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, true);
           BaseObjectCollList roofs          = pEnv.GetObjects(ObjectSearchScope.Document, null, typeof(CyAEC.Elements.BaseRoof), true);
 
-          AECManager.BearersClipExecution(pEnv, walls, bearers, roofs, true);
+          AECManager.ClipCeilingDelegate(pEnv, walls, bearers, roofs, true);
 
-          BaseObjectCollList bearersToClip  = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
+          BaseObjectCollList bearersToClip  = AECManager.strikeThroughObjects(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
           AECManager.strikeThroughObjects(pEnv, bearersToClip, null, null, null, null, false, true);
         }
       }
@@ -426,10 +426,10 @@ namespace Brivelin.CyAEC {
       {
         BaseObjectCollList storeyBearers    = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pStory, true);
         BaseObjectCollList roofs            = pEnv.GetObjects(ObjectSearchScope.Document, null, typeof(CyAEC.Elements.BaseRoof), true);
-        AECManager.BearersClipExecution(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Ceiling, storeyBearers, pWalls);
-        AECManager.BearersClipExecution(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Roof, roofs, pWalls);
+        AECManager.CollectWallsToClip(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Ceiling, storeyBearers, pWalls);
+        AECManager.CollectWallsToClip(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Roof, roofs, pWalls);
 
-        AECManager.BearersClipExecution(pEnv, pWalls, storeyBearers, roofs, true);
+        AECManager.ClipCeilingDelegate(pEnv, pWalls, storeyBearers, roofs, true);
 
         if (Settings.Diverse.AutoWallClipping == true)
 	      {
