@@ -52,10 +52,10 @@ namespace Brivelin.CyAEC {
           
           // The wall is clipped against the story's bearers and all roofs first; then the bearers
           // that clip against this wall are clipped.
-          AECManager.BearersClipExecution(pEnv, walls, bearers, roofs, true);
+          AECManager.ClipCeilingDelegate(pEnv, walls, bearers, roofs, true);
 
-          BaseObjectCollList bearersToClip  = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
-          AECManager.BearersClipExecution(pEnv, bearersToClip, null, null, null, null, false, true);
+          BaseObjectCollList bearersToClip  = AECManager.strikeThroughObjects(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
+          AECManager.strikeThroughObjects(pEnv, bearersToClip, null, null, null, null, false, true);
         }
       }
       else
@@ -271,10 +271,10 @@ namespace Brivelin.CyAEC {
           BaseObjectCollList bearers        = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, true);
           BaseObjectCollList roofs          = pEnv.GetObjects(ObjectSearchScope.Document, null, typeof(CyAEC.Elements.BaseRoof), true);
 
-          AECManager.BearersClipExecution(pEnv, walls, bearers, roofs, true);
+          AECManager.ClipCeilingDelegate(pEnv, walls, bearers, roofs, true);
 
-          BaseObjectCollList bearersToClip  = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
-          AECManager.BearersClipExecution(pEnv, bearersToClip, null, null, null, null, false, true);
+          BaseObjectCollList bearersToClip  = AECManager.strikeThroughObjects(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
+          AECManager.strikeThroughObjects(pEnv, bearersToClip, null, null, null, null, false, true);
         }
       }
       else
@@ -426,15 +426,15 @@ namespace Brivelin.CyAEC {
       {
         BaseObjectCollList storeyBearers    = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pStory, true);
         BaseObjectCollList roofs            = pEnv.GetObjects(ObjectSearchScope.Document, null, typeof(CyAEC.Elements.BaseRoof), true);
-        AECManager.BearersClipExecution(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Ceiling, storeyBearers, pWalls);
-        AECManager.BearersClipExecution(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Roof, roofs, pWalls);
+        AECManager.CollectWallsToClip(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Ceiling, storeyBearers, pWalls);
+        AECManager.CollectWallsToClip(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Roof, roofs, pWalls);
 
-        AECManager.BearersClipExecution(pEnv, pWalls, storeyBearers, roofs, true);
+        AECManager.ClipCeilingDelegate(pEnv, pWalls, storeyBearers, roofs, true);
 
         if (Settings.Diverse.AutoWallClipping == true)
 	      {
           BaseObjectCollList  storeyFloors    = pEnv.GetObjects(ObjectSearchScope.GivenObject, pStory, typeof(CyAEC.Elements.BaseFloor));
-          AECManager.BearersClipExecution(pEnv, storeyFloors, null, null, null, roofs, false, true);
+          AECManager.strikeThroughObjects(pEnv, storeyFloors, null, null, null, roofs, false, true);
 	      }
       }
 
@@ -467,6 +467,14 @@ namespace Brivelin.CyAEC {
     /// <summary>
     /// Returns only bearers whose wall type equals pWallType; an empty list if none match.
     /// </summary>
+    /// <summary>
+    /// All bearers in the scope (pRecursive as for GetObjects).
+    /// </summary>
+    private static BaseObjectCollList GetBearers(CyAEC.Model.BEnvironment pEnv, ObjectSearchScope pSearchScope, BaseObject pParent, bool pRecursive)
+    {
+      return pEnv.GetObjects(pSearchScope, pParent, typeof(CyAEC.Elements.BaseBearer), pRecursive);
+    }
+
     private static BaseObjectCollList GetBearers(CyAEC.Model.BEnvironment pEnv, ObjectSearchScope pSearchScope, BaseObject pParent, WallType pWallType)
     {
       BaseObjectCollList          bearers             = new BaseObjectCollList();
@@ -549,7 +557,7 @@ namespace Brivelin.CyAEC {
       if (pBearer.Props.WallType == WallType.UpstandBeam)
       {
         BaseObjectCollList            bearerToClip        = pEnv.GetObjects(ObjectSearchScope.GivenObject, story, typeof(CyAEC.Elements.BaseFloor));
-        AECManager.BearersClipExecution(pEnv, bearerToClip, componentToSetSolid, null, null, null, false, true);
+        AECManager.strikeThroughObjects(pEnv, bearerToClip, componentToSetSolid, null, null, null, false, true);
       }
 
       BaseObjectCollList              roofs               = pEnv.GetObjects(ObjectSearchScope.Document, null, typeof(CyAEC.Elements.BaseRoof), true);
@@ -587,7 +595,7 @@ namespace Brivelin.CyAEC {
       BaseObjectCollList floorsList   = pEnv.GetObjects(ObjectSearchScope.GivenObject, story, typeof(CyAEC.Elements.BaseFloor));
 
       // do the process
-      AECManager.BearersClipExecution(pEnv, floorsList, bearers, chimneys, supportsList, roofsInDoc, true, true);
+      AECManager.strikeThroughObjects(pEnv, floorsList, bearers, chimneys, supportsList, roofsInDoc, true, true);
     }
 
 

@@ -52,7 +52,7 @@ namespace Brivelin.CyAEC
                                     // opening solid is cloned so the test does not consume it.
                                     if (!(opening.Parent is BaseWall) && !solid.Intersectioned((Solid) opening.OpeningSolid.Clone()).IsEmpty)
                                     {
-                                        AddToObjColl(obList, opening);
+                                        AddUniqueItemsToList(obList, opening);
                                     }
                                 }
                             }
@@ -92,7 +92,7 @@ namespace Brivelin.CyAEC
                             // the ceiling contour, not only when it is fully covered.
                             if (ceiling.Contour.IsAnyPointInside(contour))
                             {
-                                AddToObjColl(obList, chimney);
+                                AddUniqueItemsToList(obList, chimney);
                             }
                         }
                     }
@@ -110,7 +110,7 @@ namespace Brivelin.CyAEC
                     BaseObjectCollList refObjects = new BaseObjectCollList();
                     refObjects.Add(chim);
                     BaseObjectCollList objects = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true);
-                    BaseObjectCollList list4 = GetObjCollFromDocument(environment, ObjectSearchScope.Document, null, true);
+                    BaseObjectCollList list4 = GetBearers(environment, ObjectSearchScope.Document, null, true);
                     BaseObjectCollList ceilingList = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseFloor));
                     BaseObjectCollList chims = new BaseObjectCollList();
                     // The rooms touched by the chimney are gathered first. Steps that follow rely
@@ -145,7 +145,7 @@ namespace Brivelin.CyAEC
                         }
                         catch (Exception exception)
                         {
-                            Logging.Log(null, Local._PP.L(0x80c), exception, LoggingType.Debug);
+                            Logging.Log(null, A.PP.L(0x80c), exception, LoggingType.Debug);
                             // When rebuilding fails, the cladding is skipped. It is neither
                             // clipped nor reinserted into the view.
                             continue;
@@ -193,8 +193,8 @@ namespace Brivelin.CyAEC
                         {
                             // Each roof contributes two solids, the part above the internal
                             // cladding and the part below the top side of the cladding layer.
-                            int num2 = solids.Add(GetRoofSolidFromRoof(environment, roof, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, true));
-                            int num3 = solids.Add(GetRoofSolidFromRoof(environment, roof, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, true, true, true));
+                            int num2 = solids.Add(GetRoofSolid(environment, roof, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, true));
+                            int num3 = solids.Add(GetRoofSolid(environment, roof, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, true, true, true));
                         }
                     }
                     // All solids are clipped in a single call before rooflight openings are cut,
@@ -222,8 +222,8 @@ namespace Brivelin.CyAEC
                     // The chimney being edited is removed from the list of other chimneys, so it
                     // is not used as a clipping solid for itself.
                     solidsToClipAgainst.Remove(chim);
-                    BaseObjectCollList roomsClippedByRoofs = GetObjCollFromDocument(environment, ObjectSearchScope.Document, null, true);
-                    BaseObjectCollList upstandBeams = GetObjCollFromDocument(environment, ObjectSearchScope.Document, null, WallType.UpstandBeam);
+                    BaseObjectCollList roomsClippedByRoofs = GetBearers(environment, ObjectSearchScope.Document, null, true);
+                    BaseObjectCollList upstandBeams = GetBearers(environment, ObjectSearchScope.Document, null, WallType.UpstandBeam);
                     BaseObjectCollList list5 = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseSupport));
                     BaseObjectCollList list6 = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true);
                     BaseObjectCollList list7 = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoofWindow));
@@ -280,22 +280,22 @@ namespace Brivelin.CyAEC
                         // Any other room is tested against every roof, one at a time.
                         if (room.IsClippedByRoof())
                         {
-                            AddToObjColl(obList, room);
+                            AddUniqueItemsToList(obList, room);
                         }
                         else
                         {
                             foreach (BaseRoof roof in refObjects)
                             {
-                                Solid solid = GetRoofSolidFromRoof(environment, roof, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
+                                Solid solid = GetRoofSolid(environment, roof, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
                                 // The volume solid is created on demand, because an empty volume
                                 // would never intersect a roof.
                                 if (room.VolumeSolid.IsEmpty)
                                 {
-                                    room.AddVolumeSolid();
+                                    room.CreateDependentObjects();
                                 }
                                 if (!room.VolumeSolid.Intersectioned((Solid) solid.Clone()).IsEmpty)
                                 {
-                                    AddToObjColl(obList, room);
+                                    AddUniqueItemsToList(obList, room);
                                 }
                             }
                         }
@@ -311,7 +311,7 @@ namespace Brivelin.CyAEC
                             // ceiling contour.
                             if (ceiling.Contour.IsAnyPointInside(room2.Contour))
                             {
-                                AddToObjColl(obList, room2);
+                                AddUniqueItemsToList(obList, room2);
                             }
                         }
                     }
@@ -332,7 +332,7 @@ namespace Brivelin.CyAEC
                             // against each room's contour.
                             if (room3.Contour.IsAnyPointInside(contour))
                             {
-                                AddToObjColl(obList, room3);
+                                AddUniqueItemsToList(obList, room3);
                             }
                         }
                     }
@@ -353,7 +353,7 @@ namespace Brivelin.CyAEC
                             poly2.Transform(support.Transformation.Matrix);
                             if (room4.Contour.IsAnyPointInside(poly2))
                             {
-                                AddToObjColl(obList, room4);
+                                AddUniqueItemsToList(obList, room4);
                             }
                         }
                     }
@@ -374,7 +374,7 @@ namespace Brivelin.CyAEC
                         // The volume solid is rebuilt before clipping when take-offs are adjusted,
                         // so subtractions start from the unclipped room rather than from earlier
                         // results.
-                        room.AddVolumeSolid();
+                        room.CreateDependentObjects();
                     }
                     // Stays 0 when the room has no volume solid, so any non-zero volume afterwards
                     // counts as a change.
@@ -400,7 +400,7 @@ namespace Brivelin.CyAEC
                     {
                         foreach (BaseRoof roof in roofsColl)
                         {
-                            int num3 = solids.Add(GetRoofSolidFromRoof(environment, roof, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
+                            int num3 = solids.Add(GetRoofSolid(environment, roof, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
                         }
                     }
                     if (supportsColl != null)
@@ -433,7 +433,7 @@ namespace Brivelin.CyAEC
                         }
                         catch (Exception exception)
                         {
-                            Logging.Log(null, Local._PP.L(0x7e3), exception.Message, LoggingType.Debug);
+                            Logging.Log(null, A.PP.L(0x7e3), exception.Message, LoggingType.Debug);
                         }
                     }
                     double num5 = room.VolumeSolid.Volume();
@@ -499,7 +499,7 @@ namespace Brivelin.CyAEC
                 {
                     if (room.Cladding == null)
                     {
-                        room.AddInternalCladding();
+                        room.CreateCladding();
                     }
                     // AddInternalCladding may still leave Cladding null, so the result is checked
                     // before it is listed.
@@ -510,7 +510,7 @@ namespace Brivelin.CyAEC
                 }
                 else if (room.Cladding != null)
                 {
-                    room.RemoveInternalCladding();
+                    room.RemoveCladding();
                 }
             }
             return list;
@@ -530,8 +530,8 @@ namespace Brivelin.CyAEC
             {
                 // Roof solids are computed only when the document has roofs. Otherwise both stay
                 // null and no roof solids are used.
-                solidsToClipAgainst = GetRoofSolidsCollFromDocument(environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, true);
-                roofSolids = GetRoofSolidsCollFromDocument(environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, true, true, true);
+                solidsToClipAgainst = GetRoofSolid(environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, true);
+                roofSolids = GetRoofSolid(environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, true, true, true);
             }
             ClipInternalCladdings(environment, internalCladdingColl, clippingCeilingsOb, externalCladdingsOb, list, chimList, solidsToClipAgainst, roofSolids);
         }

@@ -54,7 +54,7 @@ namespace Brivelin.CyAEC
       // The flag true on the wall lookup also pulls in walls from the neighbour story, as the
       // trailing comment states.
       BaseObjectCollList PllBWallList     = Environment.GetObjects(SearchScope, StoryMussAlleSchraegenSchneiden, typeof(BaseWall),  true);// pll has to get updated with all from neighbour story
-      BaseObjectCollList PllCwmzList      = GetCwmzList(Environment, SearchScope, StoryMussAlleSchraegenSchneiden, true);
+      BaseObjectCollList PllCwmzList      = ClipCeilings(Environment, SearchScope, StoryMussAlleSchraegenSchneiden, true);
       BaseObjectCollList PllBFloorList    = Environment.GetObjects(SearchScope, StoryMussAlleSchraegenSchneiden, typeof(BaseFloor));
       BaseObjectCollList PllBearerList    = Environment.GetObjects(SearchScope, StoryMussAlleSchraegenSchneiden, typeof(BaseBearer));
       BaseObjectCollList PllSupportList   = Environment.GetObjects(SearchScope, StoryMussAlleSchraegenSchneiden, typeof(BaseSupport));
@@ -62,18 +62,18 @@ namespace Brivelin.CyAEC
 
       // Order matters: walls are processed before floors, bearers, supports and rooms, and the
       // auxiliary room list is built only after the main rooms have been updated.
-      TransferExtentsToWswpAndWsrp(Environment, PllBWallList, PllCwmzList, PllBRoofList, true);
-      TransferExtentsToWsrp(Environment, PllCwmzList, null, PllBRoofList, PllChimneyList, true);
-      TransferExtentsToWswpAndWsrp(Environment, PllBFloorList, PllBearerList, PllChimneyList, PllSupportList, PllBRoofList, true, true);
-      TransferExtentsToWswpAndWsrp(Environment, PllBearerList, PllBRoofList, true);
-      TransferExtentsToWsrp(Environment, PllSupportList, PllBRoofList, PllCwmzList, true);
-      TransferExtentsToWswpAndWsrp(Environment, PllERoomsList, PllCwmzList, PllBRoofList, PllSupportList, PllChimneyList, true);
+      ClipCeilingDelegate(Environment, PllBWallList, PllCwmzList, PllBRoofList, true);
+      ClipCeilings(Environment, PllCwmzList, null, PllBRoofList, PllChimneyList, true);
+      strikeThroughObjects(Environment, PllBFloorList, PllBearerList, PllChimneyList, PllSupportList, PllBRoofList, true, true);
+      ClipBearers(Environment, PllBearerList, PllBRoofList, true);
+      strikeThroughSupport(Environment, PllSupportList, PllBRoofList, PllCwmzList, true);
+      ClipRooms(Environment, PllERoomsList, PllCwmzList, PllBRoofList, PllSupportList, PllChimneyList, true);
 
       // The auxiliary rooms are derived from the room list just updated, and they are additionally
       // trimmed against roof windows.
-      BaseObjectCollList PllAuxERoomsList = GetAuxERoomsListForUpdateExtentsModell(Environment, PllERoomsList);
+      BaseObjectCollList PllAuxERoomsList = GetRoofClippedCladdings(Environment, PllERoomsList);
 
-      TransferExtentsToWswpAndWsrp(Environment, PllAuxERoomsList, PllCwmzList, PllRoofWindList, PllChimneyList, PllSupportList, PllBRoofList, true);
+      ClipInternalCladdings(Environment, PllAuxERoomsList, PllCwmzList, PllRoofWindList, PllChimneyList, PllSupportList, PllBRoofList, true);
     }
 
     /// <summary>
@@ -104,13 +104,13 @@ namespace Brivelin.CyAEC
         // The seven lists differ in solid type and in the three flags passed; lists with the same
         // solid type must keep their own flag combination, because each one feeds a different cut
         // below.
-        PllSolAboveConstrLayerList     = BuildRoofSolidList(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
-        PllSolAboveConstrLayerOpenList = BuildRoofSolidList(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, false, false, false);
-        PllSolAboveRaftersList         = BuildRoofSolidList(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveRaftersCladding, true, false, false);
-        PllSolBelowIntCladdingList     = BuildRoofSolidList(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, false, true, false);
-        PllSolAboveIntCladdingList     = BuildRoofSolidList(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, false);
-        PllSolAboveIntCladdingAllList  = BuildRoofSolidList(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, true);
-        PllSolBelowIntCladdingAllList  = BuildRoofSolidList(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, true, true, true);
+        PllSolAboveConstrLayerList     = GetRoofSolid(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
+        PllSolAboveConstrLayerOpenList = GetRoofSolid(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, false, false, false);
+        PllSolAboveRaftersList         = GetRoofSolid(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveRaftersCladding, true, false, false);
+        PllSolBelowIntCladdingList     = GetRoofSolid(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, false, true, false);
+        PllSolAboveIntCladdingList     = GetRoofSolid(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, false);
+        PllSolAboveIntCladdingAllList  = GetRoofSolid(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, true);
+        PllSolBelowIntCladdingAllList  = GetRoofSolid(Environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, true, true, true);
       }
 
       BaseObjectCollList PllBChimneyList = Environment.GetObjects(SearchScope, null, typeof(BaseChimney));
@@ -132,8 +132,8 @@ namespace Brivelin.CyAEC
       BaseObjectCollList PllERoomsList   = Environment.GetObjects(ObjectSearchScope.Document, null, typeof(BRoom));
       BaseObjectCollList PllRoofWindList = Environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoofWindow));
 
-      CutObjectsWithRoofSolids(Environment, PllObjToCutList, PllCeilingList, PllBChimneyList, PllSolAboveConstrLayerList);
-      CutObjectsWithRoofSolids(Environment, PllBearerWallList, PllBFloorList, PllBChimneyList, PllSupportList, PllSolAboveConstrLayerList);
+      ClipCeilingsAgainstBearersAndChimneys(Environment, PllObjToCutList, PllCeilingList, PllBChimneyList, PllSolAboveConstrLayerList);
+      ClipFloors(Environment, PllBearerWallList, PllBFloorList, PllBChimneyList, PllSupportList, PllSolAboveConstrLayerList);
       // Runs after walls and bearers have been cut, so the roof solids are recalculated from the
       // updated elements before ceilings and rooms are cut with them.
       RecalcRoofSolids(Environment, PllBRoofList, false);
@@ -150,7 +150,7 @@ namespace Brivelin.CyAEC
         {
           if (ERoom.Cladding == null)
           {
-            ERoom.AddCladding();
+            ERoom.CreateCladding();
           }
           PllERoomCladdingsList.Add(ERoom.Cladding);
         }

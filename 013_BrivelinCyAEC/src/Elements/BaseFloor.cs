@@ -117,7 +117,7 @@ namespace Brivelin.CyAEC.Elements
 		/// <summary>
         /// Floor Type Create Default Constructor
         /// </summary>
-	    public BaseFloor(IList propsList):base(null)
+	    public BaseFloor(IList propsList): base((Brivelin.CyCore.Document)null)
 	    {
             Type objType = typeof(BaseFloor);
 
@@ -936,7 +936,7 @@ namespace Brivelin.CyAEC.Elements
             if(newFloor == null) return;
 
             AECManagerEventArgs eventArgs = new AECManagerEventArgs(this, newFloor);
-            AECManager.FireAECManagerEvent(eventArgs);
+            AECManager.InvokeFloorAssignPropsFromExistingFloor(eventArgs);
 
 	        //do not set contour !!!
             Poly2 tempPoly = new Poly2(this.Contour);

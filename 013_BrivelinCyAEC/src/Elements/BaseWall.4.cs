@@ -7,6 +7,7 @@ using Brivelin.CyCore.Serialization;
 using Brivelin.CyCore.Editing.AssignProperties;
 using Brivelin.CyCore.Quantities;
 using Brivelin.CyMath;
+using static Brivelin.CyMath.Geo2D.Intersection2;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
@@ -150,7 +151,7 @@ namespace Brivelin.CyAEC.Elements
 							edgeEnd = 3;
 						}
 						//
-						Poly2List clipped = Poly2Clipper.Clip(Poly2Clipper.OperationType.INTERSECTION, new Poly2Ex(gapPoly), cutOuts);
+						Poly2List clipped = Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, new Poly2Ex(gapPoly), cutOuts);
 						if ((clipped != null) && (clipped.Count > 0))
 						{
 							foreach (Poly2 piece in clipped)

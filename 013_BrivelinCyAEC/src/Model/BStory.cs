@@ -2624,30 +2624,30 @@ namespace Brivelin.CyAEC.Model
 					} 
 					else
 					{
-					   roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.roomTextModel);
+					   roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.RoomTextProperties);
 					}
 					deletedRoomTexts.RemoveAt(0);
 				}
 				else
 				{
-					roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.roomTextModel);
+					roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.RoomTextProperties);
 				}
 			}
 			else
 			{
-				roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.roomTextModel);
+				roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.RoomTextProperties);
 			}
 
 			//Create a new Floor for every Room otherwise 
 			//this will conduce to errors when intersecting walls
-			room.ConstructRoomFloor (currentFoil, false, segmentList);
+			room.OnNewRoomSet (currentFoil, false, segmentList);
 			Document.Insert (room.Floor, currentFoil, Document.UndoMode.None);
 
 			AddRoom (room, CurrentFoil, Document.UndoMode.None);
 			UpdateWallSegmentsWithCurrentRoomRefs (room, segmentList);
 
 			AECManagerEventArgs args = new AECManagerEventArgs (room, null);
-			AECManager.OnAddedRoom (args);
+			AECManager.InvokeOneRoomCreated (args);
 
 			return room;
 		}
@@ -3858,7 +3858,7 @@ namespace Brivelin.CyAEC.Model
 
 						if (grzInRe.Hit)
 						{
-							if (grzInRe.Type == Intersection2.LineIntersectionType.Segment)
+							if (grzInRe.Type == Intersection2.LineIntersectionType.InsideBoth)
 							{
 								return rightSegment;
 							}
@@ -3872,7 +3872,7 @@ namespace Brivelin.CyAEC.Model
 
 						if (grzInRe.Hit)
 						{
-							if (grzInRe.Type == Intersection2.LineIntersectionType.Segment)
+							if (grzInRe.Type == Intersection2.LineIntersectionType.InsideBoth)
 							{
 								return rightSegment;
 							}
@@ -3891,7 +3891,7 @@ namespace Brivelin.CyAEC.Model
 
 						if (grzInRe.Hit)
 						{
-							if (grzInRe.Type == Intersection2.LineIntersectionType.Segment)
+							if (grzInRe.Type == Intersection2.LineIntersectionType.InsideBoth)
 							{
 								return leftSegment;
 							}
@@ -3902,7 +3902,7 @@ namespace Brivelin.CyAEC.Model
 
 						if (grzInRe.Hit)
 						{
-							if (grzInRe.Type == Intersection2.LineIntersectionType.Segment)
+							if (grzInRe.Type == Intersection2.LineIntersectionType.InsideBoth)
 							{
 								return leftSegment;
 							}
@@ -3967,14 +3967,14 @@ namespace Brivelin.CyAEC.Model
 			// intersect the neighbouring parallel lines
 			Vector2 point = new Vector2();
 
-			if (nl[0].IntersectLine (nl[nl.Count-1], 1e-10, point) != Line2.IntersectLineResult.NoIntersection)
+			if (nl[0].IntersectLine (nl[nl.Count-1], 1e-10, point) != Line2.IntersectLineResult.None)
 			{
 				int nd = poly.Points.Add (new Vector2(point));
 			}
 
 			for (int ind = 0; ind < nl.Count - 1; ind++) 
 			{
-				if (nl[ind].IntersectLine (nl[ind+1], 1e-010, point) != Line2.IntersectLineResult.NoIntersection)
+				if (nl[ind].IntersectLine (nl[ind+1], 1e-010, point) != Line2.IntersectLineResult.None)
 				{
 					int nd = poly.Points.Add (new Vector2(point));
 				}
