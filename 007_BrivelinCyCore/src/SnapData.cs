@@ -20,7 +20,9 @@ namespace Brivelin.CyCore
 			Point,
 			Line,
 			Intersection,
-			Plane
+			Plane,
+			Quadrant,
+			Tangent
 		}
 
 		#region Fields (10) 

@@ -37,6 +37,23 @@ namespace Brivelin.CyNcStruct
         }
 
         /// <summary>
+        /// Balken von p1 nach p2 unter diesem Knoten.
+        /// </summary>
+        public NcNode CreateBeamNode(bool withBeams, string name, Vector3 p1, Vector3 p2, eAxisPosture posture, double width, double height, int matID)
+        {
+            return CreateBeamNode(withBeams, name, new RayXYZ(true, p1, p2), posture, width, height, matID);
+        }
+
+        /// <summary>
+        /// Balken von p1 nach p2, um rotX (Bogenmaß) um seine Achse gedreht.
+        /// </summary>
+        public NcNode CreateBeamNode(bool withBeams, string name, Vector3 p1, Vector3 p2, eAxisPosture posture, double width, double height, double rotX, int matID)
+        {
+            if (p1 == null || p2 == null || (p2 - p1).Length < 1e-9) return null;
+            return CreateBeamNode(withBeams, name, Matrix34.RotationX(rotX) * Matrix34.FromTwoPoints(p1, p2), posture, (p2 - p1).Length, width, height, matID);
+        }
+
+        /// <summary>
         /// Balken der Länge length längs der x-Achse von matrix unter diesem Knoten.
         /// </summary>
         public NcNode CreateBeamNode(bool withBeams, string name, Matrix34 matrix, eAxisPosture posture, double length, double width, double height, int matID)

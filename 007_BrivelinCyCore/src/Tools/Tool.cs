@@ -62,7 +62,11 @@ namespace Brivelin.CyCore.Tools
          Point,
          Object,
          Abort,
-         Exit
+         Exit,
+			// names of another version
+			Continue = GoOn,
+			Success = Done,
+			Exception = Abort
       }
 
       [Flags]

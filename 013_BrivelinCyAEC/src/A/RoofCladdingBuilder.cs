@@ -865,7 +865,7 @@ namespace A
 
 		private PlanePN GetMitrePlane(RayXYZ first, RayXYZ second)
 		{
-			return this.roofElement.YL(first, second);
+			return this.roofElement.GetInterpolatedPlane(first, second);
 		}
 
 		private void TrimGutterAtVerges(RayXYZ ray, RayXYZArray rays, double accuracy)

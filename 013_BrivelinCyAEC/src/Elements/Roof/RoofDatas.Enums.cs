@@ -35,7 +35,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// <summary> The living surface colour </summary>
 		LivingSurface,	
 		/// <summary> the outside surface colour </summary>
-		OuterSurface
+		OuterSurface,
+		// names of another version
+		RoofRidge = RidgeTile,
+		GutterOuter = RainGutter
 	};
 	#endregion
 
@@ -286,6 +289,8 @@ namespace Brivelin.CyAEC.Elements.Roof
 		EavesHeight_d,
 		DistancetoKerv_r,
 		Distance_a,
-		SupportHeight_h
+		SupportHeight_h,
+		// name of another version
+		Height = SupportHeight_h
 	};
 }

@@ -98,7 +98,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 				{
 					// The window is handed the new crease before UpdateInsertionLine, which works
 					// from the crease surface captured for it.
-					roofWin.YL(insertionCrease);
+					roofWin.SetParentRoofCrease(insertionCrease);
 				}
 
 				// set roof window specific if applicable
@@ -465,7 +465,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 
 						// Turns the foil working-plane elevation into the absolute height of the
 						// horizontal cutting plane.
-						double height = bw.RoofWindowProps.YL(z);
+						double height = bw.RoofWindowProps.UpdateReveals(z);
 						Plane worldPlane = new Plane(Vector3.unitZ, height);
 						Plane lp = creaseSurface.GetPolygonPlane();
 						lp.Normal.Invert();

@@ -581,7 +581,7 @@ namespace Brivelin.CyAEC.Elements.Roof
                     r2 = new RayXYZ(true, value2, line2);
                 }
 
-                return mRef.YL(r1, r2);
+                return mRef.GetInterpolatedPlane(r1, r2);
             }
             catch (Exception ex) { Logging.Log(this, ex.StackTrace, LoggingType.Error); return null; }
         }
@@ -599,7 +599,7 @@ namespace Brivelin.CyAEC.Elements.Roof
                 // calls reuse it.
                 if (mRef.mSolidInvers == null)
                 {
-                    mRef.mSolidInvers = new RoofSolidHelpElement(eRoofSolidTyp.AboveRafters, mRef.YL(false, false), null, 0, true);
+                    mRef.mSolidInvers = new RoofSolidHelpElement(eRoofSolidTyp.AboveRafters, mRef.CreateInverseSolid(false, false), null, 0, true);
                 }
 
                 // The template solid built here is placed as a milled-out body in CreateGableStone
