@@ -54,6 +54,9 @@ namespace Brivelin.CyAEC.Elements.Roof
         BaseObjectCollList mRoofWindowList;
         [NonSerialized]
         RayXYZArray mRafterAxisField;
+        // The crease's surfaces in crease coordinates (CalculatePolygons), from which the rafters are laid.
+        [NonSerialized]
+        Poly3List mLocalPolygons;
 
         #endregion
 
@@ -377,6 +380,122 @@ namespace Brivelin.CyAEC.Elements.Roof
         public Matrix34 GetMatrix()
         {
             return mCreaseReference == null ? null : mCreaseReference.ComputeMatrix();
+        }
+
+        /// <summary>
+        /// The normal of the crease's roof plane; null before the engine crease is built.
+        /// </summary>
+        public Vector3 GetCreaseNormal()
+        {
+            Matrix34 matrix = GetMatrix();
+            return matrix == null ? null : matrix.MultNormal(new Vector3(0.0, 0.0, 1.0));
+        }
+
+        /// <summary>
+        /// Moves the rafter axes with the roof.
+        /// </summary>
+        public void Transform(Matrix4 m)
+        {
+            if (mRafterAxisField == null)
+                return;
+            foreach (RayXYZ ray in mRafterAxisField.Rays)
+            {
+                Vector3 end = ray.End;
+                ray.Org.Transform(m);
+                end.Transform(m);
+                ray.Dir = end - ray.Org;
+            }
+        }
+
+        /// <summary>
+        /// Takes the crease's surfaces into crease coordinates (x along the eaves, y up the slope),
+        /// each point tagged with its roof edge, for the rafter layout.
+        /// </summary>
+        public void CalculatePolygons()
+        {
+            mLocalPolygons = null;
+            Matrix34 matrix = GetMatrix();
+            if (matrix == null)
+                return;
+            Matrix34 toLocal = Matrix34.Invert(matrix);
+            mLocalPolygons = new Poly3List();
+            for (int i = 0; i < mCreaseReference.GetSurfaceCount(); i++)
+            {
+                GarmeZoSurface surface = mCreaseReference.GetSurface(i);
+                if (surface == null)
+                    continue;
+                Poly3 local = new Poly3();
+                foreach (Vector3 point in surface.Points)
+                {
+                    Vector3 p = toLocal.MultPoint(point);
+                    p.Tag = point as GarmeZoEdge;
+                    local.Points.Add(p);
+                }
+                mLocalPolygons.Add(local);
+            }
+        }
+
+        /// <summary>
+        /// Lays the rafters (RafterAxisField): lines up the slope, at most the rafter's maximum
+        /// distance apart, evenly spread over each surface between its sides less the head
+        /// distance (at least half a rafter), clipped to the surface; each axis carries the pair of
+        /// roof edges it ends at (A.FJ).
+        /// </summary>
+        public void CalculateCreaseParts()
+        {
+            mRafterAxisField = null;
+            Matrix34 matrix = GetMatrix();
+            if (matrix == null || mLocalPolygons == null)
+                return;
+            mRafterAxisField = new RayXYZArray();
+            double half = 0.5 * GetWoodDimension(RoofComponentType.Rafter, false);
+            double spacing = (mRafter != null && mRafter.MaxDistance > half) ? mRafter.MaxDistance : 0.8;
+            double head = Math.Max(half, mRafter != null ? mRafter.HeadDistance : 0.0);
+            foreach (Poly3 poly in mLocalPolygons)
+            {
+                Vector3List points = poly.Points;
+                if (points.Count < 3)
+                    continue;
+                double xmin = double.MaxValue, xmax = double.MinValue;
+                foreach (Vector3 p in points)
+                {
+                    xmin = Math.Min(xmin, p.x);
+                    xmax = Math.Max(xmax, p.x);
+                }
+                double a = xmin + head, b = xmax - head;
+                int count = b > a ? (int)Math.Ceiling((b - a) / spacing - 1E-09) : 0;
+                for (int i = 0; i <= count; i++)
+                {
+                    double x = count == 0 ? 0.5 * (xmin + xmax) : a + i * (b - a) / count;
+                    AddRafters(matrix, points, x);
+                }
+            }
+        }
+
+        // The pieces of the line x = const inside the polygon, as rafter axes in world coordinates.
+        private void AddRafters(Matrix34 matrix, Vector3List points, double x)
+        {
+            System.Collections.Generic.List<double> ys = new System.Collections.Generic.List<double>();
+            System.Collections.Generic.List<GarmeZoEdge> edges = new System.Collections.Generic.List<GarmeZoEdge>();
+            for (int i = 0; i < points.Count; i++)
+            {
+                Vector3 p = points[i], q = points[(i + 1) % points.Count];
+                if ((p.x <= x && q.x > x) || (q.x <= x && p.x > x))
+                {
+                    double y = p.y + (x - p.x) * (q.y - p.y) / (q.x - p.x);
+                    int k = 0;
+                    while (k < ys.Count && ys[k] < y)
+                        k++;
+                    ys.Insert(k, y);
+                    edges.Insert(k, p.Tag as GarmeZoEdge);
+                }
+            }
+            for (int k = 0; k + 1 < ys.Count; k += 2)
+            {
+                RayXYZ ray = new RayXYZ(true, matrix.MultPoint(x, ys[k], 0.0), matrix.MultPoint(x, ys[k + 1], 0.0));
+                ray.Tag = new A.FJ(edges[k], edges[k + 1]);
+                mRafterAxisField.Add(ray);
+            }
         }
 
         /// <summary>
