@@ -30,12 +30,12 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				CurveBaseEleCollection elements = this.CurveWalkingLine.Elements;
 				// First pass adds every flight's solids in walking-line order, so they come before
 				// all landing plates in the result.
-				for (CurveBaseEle curveBaseEle = elements[0]; curveBaseEle != null; curveBaseEle = curveBaseEle.Next)
+				for (CurveBaseEle curveBaseEle = elements[0]; curveBaseEle != null; curveBaseEle = curveBaseEle.mNextElement)
 				{
-					if (curveBaseEle is FlightCurveEle)
+					if (curveBaseEle is A.LinearStairCurve)
 					{
-					    FlightCurveEle flightCurveEle = curveBaseEle as FlightCurveEle;
-					    StaircaseBase staircaseBase = flightCurveEle.Element as StaircaseBase;
+					    A.LinearStairCurve flightCurveEle = curveBaseEle as A.LinearStairCurve;
+					    StaircaseBase staircaseBase = flightCurveEle.mTag as StaircaseBase;
 					    if (staircaseBase is LShapeStairKneeCurve)
 					    {
 					        (staircaseBase as LShapeStairKneeCurve).IsLeft();
@@ -47,9 +47,9 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					    }
 					}
 				}
-				for (CurveBaseEle curveBaseEle = elements[0]; curveBaseEle != null; curveBaseEle = curveBaseEle.Next)
+				for (CurveBaseEle curveBaseEle = elements[0]; curveBaseEle != null; curveBaseEle = curveBaseEle.mNextElement)
 				{
-					LandingCurveEle landingCurveEle = curveBaseEle as LandingCurveEle;
+					A.ArcStairCurve landingCurveEle = curveBaseEle as A.ArcStairCurve;
 					if (landingCurveEle != null)
 					{
 						LandingElement landingElement = landingCurveEle.Tag as LandingElement;

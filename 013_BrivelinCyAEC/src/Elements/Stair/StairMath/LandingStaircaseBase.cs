@@ -187,7 +187,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					double lpEnd		= 0.0;
 					double rpStart		= 0.0;
 					double rpEnd		= 0.0;
-					bool res		= arc.GetOuterBorderPoints(borderLeft,borderRight,out lpStart,out lpEnd,out rpStart,out rpEnd);
+					bool res		= arc.GetBorderDistances(borderLeft,borderRight,out lpStart,out lpEnd,out rpStart,out rpEnd);
 					
 
 					// The wooden flag is written back into the shared handrail properties, so it
@@ -200,7 +200,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						// Handlauf auf dem Podestelement erzeugen.
 						if (this.mProps.HandrailLeft.Handrail)
 						{
-							SolidCollList sc2	= arc.CreateHandrail(lpStart,lpEnd,borderLeft,this.mProps.HandrailLeft,true);
+							SolidCollList sc2	= arc.CreateRailSolids(lpStart,lpEnd,borderLeft,this.mProps.HandrailLeft,true);
 							sc.AddRange(sc2);
 						}
 						// Wooden handrails get no foot rail, only the top handrail.
@@ -209,7 +209,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							// Handlauf auf dem Podestelement erzeugen.
 							if (this.mProps.HandrailLeft.Foodrail)
 							{
-								SolidCollList sc2	= arc.CreateHandrail(lpStart,lpEnd,borderLeft,this.mProps.HandrailLeft,false);
+								SolidCollList sc2	= arc.CreateRailSolids(lpStart,lpEnd,borderLeft,this.mProps.HandrailLeft,false);
 								sc.AddRange(sc2);
 							}
 						}
@@ -221,7 +221,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						double z			= arc.mLevelZ;
 						pppp.Add(new Vector2(lpStart,z));
 						pppp.Add(new Vector2(lpEnd,z));
-						SolidCollList sc3 = CreateLandingRails(true,this.mProps.HandrailLeft,borderLeft,pppp);
+						SolidCollList sc3 = M(true,this.mProps.HandrailLeft,borderLeft,pppp);
 						sc.AddRange(sc3);
 					}
 
@@ -233,7 +233,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						// Handlauf auf dem Podestelement erzeugen.
 						if (this.mProps.HandrailRight.Handrail)
 						{
-							SolidCollList sc2	= arc.CreateHandrail(rpStart,rpEnd,borderRight,this.mProps.HandrailRight,true);
+							SolidCollList sc2	= arc.CreateRailSolids(rpStart,rpEnd,borderRight,this.mProps.HandrailRight,true);
 							sc.AddRange(sc2);
 						}
 
@@ -242,7 +242,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							// Handlauf auf dem Podestelement erzeugen.
 							if (this.mProps.HandrailRight.Foodrail)
 							{
-								SolidCollList sc2	= arc.CreateHandrail(rpStart,rpEnd,borderRight,this.mProps.HandrailRight,false);
+								SolidCollList sc2	= arc.CreateRailSolids(rpStart,rpEnd,borderRight,this.mProps.HandrailRight,false);
 								sc.AddRange(sc2);
 							}
 						}
@@ -251,7 +251,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						double z			= arc.mLevelZ;
 						pppp.Add(new Vector2(rpStart,z));
 						pppp.Add(new Vector2(rpEnd,z));
-						SolidCollList sc3 = CreateLandingRails(false,this.mProps.HandrailRight,borderRight,pppp);
+						SolidCollList sc3 = M(false,this.mProps.HandrailRight,borderRight,pppp);
 						sc.AddRange(sc3);
 					}
 				}
@@ -856,7 +856,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						double x2End			= 0.0;
 						
 
-						if (last.GetOuterBorderPoints(this.CurveBorderLeft,this.CurveBorderRight,out x1, out x1End, out x2, out x2End))
+						if (last.GetBorderDistances(this.CurveBorderLeft,this.CurveBorderRight,out x1, out x1End, out x2, out x2End))
 						{
 							return new Vector2(x1,x2);
 						}
