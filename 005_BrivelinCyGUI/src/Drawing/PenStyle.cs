@@ -45,6 +45,8 @@ namespace Brivelin.CyGUI.Drawing
         ISO128_End = 29,
 
         CustomTemplate =100,
-        Solid05ArrowType37
+        Solid05ArrowType37,
+        // name of another version
+        Dashed = Dash
 	}
 }

@@ -38,6 +38,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal bool P(ArcStairCurve wr1, ArcStairCurve wr2, out MJ dl1) { return dAskLW(wr1, wr2, out dl1); }
         internal bool L(int iRows, double dHalb, ArcStairCurve pBo) { return SetBowCurve(iRows, dHalb, pBo); }
         internal bool L(double dRadius, ArcStairCurve pArc) { return snackelt(dRadius, pArc); }
+        internal static double T(double dR, MJ SC1, MJ SC2) { return GetRadius(dR, dGetAngle(SC1, SC2)); }
         internal static bool L(PJ MDLList) { return ckMDL(MDLList); }
         internal static Vector2 L(Line2 line1, Line2 line2, double parallel) { return IntersectLine(line1, line2, parallel); }
         internal static Vector2 IntersectWithLine(Line2 line1, Line2 line2, double parallel) { return IntersectLine(line1, line2, parallel); }

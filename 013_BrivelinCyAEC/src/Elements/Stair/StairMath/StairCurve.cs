@@ -364,7 +364,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         //-------------------- Hilfsmethoden 
 
         // Winkel zwischen 2 Strecken
-        internal double dGetAngle(MJ SC1, MJ SC2) {
+        internal static double dGetAngle(MJ SC1, MJ SC2) {
             double dPI2 = Math.PI * 2;
             double dDelX = SC1.XL - SC1.OL;
             double dDelY = SC1.IL - SC1.NL;
@@ -417,7 +417,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             return dPres;
         }
 
-        internal double GetRadius(double dR, double dA) {
+        internal static double GetRadius(double dR, double dA) {
             double dPres = 0;
             if (Util.Abs(dA - Math.PI) < 1e-8) {
                 return 0;

@@ -786,8 +786,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 
                 // Only the first contour of the union is used. If the union splits into several
                 // contours, the rest are ignored.
-                Poly2Ex ret = Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, new Poly2Ex(lw),
-                    new Poly2Ex(poly));
+                Poly2Ex ret = new Poly2Ex(Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, new Poly2Ex(lw),
+                    new Poly2Ex(poly)));
 
                 if (ret != null)
                 {
