@@ -66,7 +66,7 @@ namespace Brivelin.CyAEC.Elements
 			Transform3D transformation, Vector3 referenceNormal,
 			IList propsList, bool previewObject)
 			:
-			base(doc, null, transformation, referenceNormal)
+			base(doc, (BaseOpeningElementContour)null, transformation, referenceNormal)
 		{
 			Type type = typeof(BaseRoofWindow);
 			foreach (object obj in propsList)

@@ -19,6 +19,17 @@ namespace Brivelin.CyMath.Collections
         }
 
         /// <summary>
+        /// A new list of copies of the items.
+        /// </summary>
+        public object Clone()
+        {
+            Vertex3List result = new Vertex3List(Count);
+            foreach (Vertex3 item in this)
+                result.Add(new Vertex3(item));
+            return result;
+        }
+
+        /// <summary>
         /// Adds the item at the end and returns its index.
         /// </summary>
         public new int Add(Vertex3 item)

@@ -31,7 +31,7 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 			int LId = this.objectProps.Add(P);
 		}
 
-		internal TerrainFormHeightPoint(TerrainFormHeightPointProperties L):base(null) {
+		internal TerrainFormHeightPoint(TerrainFormHeightPointProperties L):base((Brivelin.CyCore.Document)null) {
 			int LId = this.objectProps.Add(L);
 		}
 
