@@ -18,7 +18,11 @@ namespace Brivelin.CyCore
       /// <summary>
       /// Last member: requests a full repaint rather than a cursor-only update.
       /// </summary>
-      InvalidateView
+      InvalidateView,
+      // names of another version the 013 files use
+      Background,
+      CursorObject,
+      Wireframe
    }
 
 }

@@ -72,7 +72,8 @@ namespace Brivelin.CyMath {
 			// names of other versions the 013 files use: same-meaning values, the rest added at the end.
 			NegPositive,
 			/// <summary>Not a winding of any polygon: setting it reverses the points.</summary>
-			UsingWindingRule
+			UsingWindingRule,
+			Undefined = None
 		}
 
 		/// <summary>

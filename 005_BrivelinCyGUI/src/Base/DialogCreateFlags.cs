@@ -32,6 +32,9 @@ namespace Brivelin.CyGUI.Base
         CloseOnClose = 0x80000,
         CloseOnEsc = 0x100000,
         FinishOnCancel = 0x200000,
-        FinishOnOK = 0x400000
+        FinishOnOK = 0x400000,
+        // names of another version the 013 files use, on free bits
+        OkCancel = 0x800000,
+        ShowFlyCat = 0x1000000
     };
 }

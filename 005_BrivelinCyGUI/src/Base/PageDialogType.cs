@@ -6,6 +6,10 @@ namespace Brivelin.CyGUI.Base
 	public enum PageDialogType
 	{
         ListDialog,
-        TreeDialog
+        TreeDialog,
+        // names of another version the 013 files use
+        Overview,
+        RuntimeOnly,
+        ModalDialog
 	}
 }

@@ -46,7 +46,9 @@ namespace Brivelin.CyCore.UndoRedo
 			Model,
 			RebuildUndo,
 			RedoGroup,
-			UndoGroup
+			UndoGroup,
+			// name of another version the 013 files use
+			Active
 		}
 		#endregion //UndoType
 

@@ -20,6 +20,8 @@ namespace Brivelin.CyAEC.Elements
     ExChanged = 4,
     ///<summary>Transformed</summary>
     Transformed = 5,
+    ///<summary>The parent changed (name of another version)</summary>
+    ChangedParent = 6
   }
 	/// <summary>
 	/// Outer is 0, so a WallType field that is never assigned reads as Outer rather than as an

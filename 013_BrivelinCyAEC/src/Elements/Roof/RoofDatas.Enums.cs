@@ -169,7 +169,9 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// <summary> Arc </summary>
 		Arc,
 		/// <summary> Eyebrow </summary>
-		Eyebrow
+		Eyebrow,
+		// name of another version
+		Prismatic
 	}
   #endregion
 

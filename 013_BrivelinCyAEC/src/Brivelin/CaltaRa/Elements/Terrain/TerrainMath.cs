@@ -117,7 +117,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             // back along the other without crossing.
             plist1.Closed=true;
             // The result is never clockwise, whatever the direction of the path.
-            if(plist1.Winding==Poly2.WindingType.CW)
+            if(plist1.Winding==Util.WindingRule.Clockwise)
             {
                 plist1.Revert();
             }
