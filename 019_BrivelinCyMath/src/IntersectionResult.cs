@@ -24,6 +24,9 @@ namespace Brivelin.CyMath
         /// <summary>The line where two planes meet.</summary>
         public Line3 IntersectionLine;
 
+        /// <summary>What the caller hit (e.g. the polygon of the plane).</summary>
+        public object Tag;
+
         public IntersectionResult(bool isIntersecting, double lambdaA, double lambdaB, Vector2 intersection)
             : this()
         {

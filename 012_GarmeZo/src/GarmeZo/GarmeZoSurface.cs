@@ -52,7 +52,7 @@ namespace GarmeZo
     public GarmeZoCreaseBase Crease
     {
       get { return (this.mParentCrease); }
-      internal set { this.mParentCrease = value; }
+      set { this.mParentCrease = value; }
     }
 
     /// <summary>

@@ -165,7 +165,7 @@ namespace Brivelin.CyAEC.Elements.Roof
             // With no layout, a thickness of 0.12 is used and a warning is logged.
             if( oLayout == null){
                 oSection.WallThickness = 0.12;
-                Logging.Log( this, PP.L(57043), LoggingType.Warning);
+                Logging.Log( this, A.PP.L(57043), LoggingType.Warning);
                 return;
             }
             oSection.WallThickness = oLayout.Thickness;

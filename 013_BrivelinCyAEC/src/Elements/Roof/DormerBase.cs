@@ -558,8 +558,8 @@ namespace Brivelin.CyAEC.Elements.Roof
                 // feed back into the tool's shared properties.
                 int indexDorm = propsList.Add(((DormerProps.Clone() as DormerBaseProperties)));
 
-                propsList.AddRange(m_wallProps);
-                propsList.AddRange(m_layoutProps);
+                propsList.AddRange(WallProps);
+                propsList.AddRange(LayoutProps);
 
                 BaseDormer dormer = NewDormer(localPos, mCurrentSection, propsList, false);
 

@@ -154,7 +154,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 					{
 						continue;
 					}
-					IVector3Enumerator enumerator4 = garmeZoSurface.Points.GetEnumerator();
+					System.Collections.Generic.IEnumerator<Vector3> enumerator4 = garmeZoSurface.Points.GetEnumerator();
 					try
 					{
 						while (enumerator4.MoveNext())
@@ -347,7 +347,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 
 		private void AddSurfaceEdges(GarmeZoSurface surface)
 		{
-			IVector3Enumerator enumerator = surface.Points.GetEnumerator();
+			System.Collections.Generic.IEnumerator<Vector3> enumerator = surface.Points.GetEnumerator();
 			try
 			{
 				while (enumerator.MoveNext())

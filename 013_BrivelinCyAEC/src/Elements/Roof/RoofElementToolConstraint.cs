@@ -140,7 +140,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 						// calculate if the end points are too close to the end of the crease
 						double factor = 0.5 * width / length;
 						double endFactor = 1.0 - factor;
-						insertionLine.OnLineSegment(point, 1e-05, ref lambdaA);
+						insertionLine.OnLineSegment(point, 1e-05, out lambdaA);
 						if (lambdaA < factor || lambdaA > endFactor)
 						{
 							Vector3 np = null;
@@ -174,7 +174,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 					{
 						// Without a line, a roof window that is not placed by picking
 						// intersections has nowhere valid to sit.
-						if (roofWin.RoofWindowProps.HeightPosition != RoofWindow.HeightPositionPicks.PickIntersections)
+						if (roofWin.RoofWindowProps.HeightPosition != BaseRoofWindowProperties.HeightPositionType.Variable)
 						{
 							validPosition = false;
 						}
@@ -436,7 +436,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 			// A copy is kept so the insertion line can be built later without going back to the
 			// intersection results; it is forced to be closed and clockwise before it is clipped.
 			creaseSurface.CopyValuesFrom(rs);
-			creaseSurface.Winding = WindingRule.Clockwise;
+			creaseSurface.Winding = Brivelin.CyMath.Util.WindingRule.Clockwise;
 			creaseSurface.Closed = true;
 
 			return rs.Crease.CreaseDataReference as RoofCrease;
@@ -451,7 +451,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 				{
 					// An insertion line is built only when the height is not picked from
 					// intersections; otherwise insertionLine stays null.
-					if (bw.RoofWindowProps.HeightPosition != RoofWindow.HeightPositionPicks.PickIntersections)
+					if (bw.RoofWindowProps.HeightPosition != BaseRoofWindowProperties.HeightPositionType.Variable)
 					{
 						double z;
 						if (bw.Foil != null)
