@@ -19,6 +19,21 @@ namespace A
         public abstract bool Contains(RoofSection section);
 
         /// <summary>
+        /// Adds copies of the roof surfaces of all creases of the section, as for one crease.
+        /// </summary>
+        public static void M(Matrix34 toLocal, RoofSection section, Poly3List surfaces)
+        {
+            if (section == null)
+            {
+                return;
+            }
+            foreach (RoofCrease crease in section.RoofCreases)
+            {
+                M(toLocal, crease, surfaces);
+            }
+        }
+
+        /// <summary>
         /// Adds copies of the crease's roof surfaces, taken into crease coordinates (toLocal), to
         /// the list.
         /// </summary>

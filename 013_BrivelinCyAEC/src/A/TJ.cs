@@ -116,7 +116,7 @@ namespace A
                   if (ele.GetPositionXY(ele.StartX, ref ptA)) {
                      if (ele.GetPositionXY(ele.EndX, ref ptE)) {
                         Vector3List model = ele.K(HL);
-                        if (ele is NR) {
+                        if (ele is ArcStairCurve) {
                            foreach (Vector3 item in model) {
                               item.Tag = PP.L(53067);
                            }

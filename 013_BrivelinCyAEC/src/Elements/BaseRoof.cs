@@ -603,7 +603,7 @@ namespace Brivelin.CyAEC.Elements
                 roofClone = RoofDoubleLayer;
 
             double extrusion = 0;
-            if (RoofProps.SurfacesOptions != RoofCladdingOptions.NoAdditionalSurface)
+            if (RoofProps.SurfacesOptions != eVisibleSurfaceOptions.None)
                 extrusion = RoofProps.dVisibleSurThickness;
 
             // The negative value offsets the layer; for example, a visible surface thickness of
@@ -752,7 +752,7 @@ namespace Brivelin.CyAEC.Elements
                 // The cladding thickness is kept to at least 0.001; for example, a thickness of
                 // 0.03 plus a visible surface of 0.02 gives an offset of -0.05.
                 double extrusion = Util.Max(0.001, RoofProps.CladdingProps.CladdingThickness);
-                if (RoofProps.SurfacesOptions != RoofCladdingOptions.NoAdditionalSurface)
+                if (RoofProps.SurfacesOptions != eVisibleSurfaceOptions.None)
                     extrusion += RoofProps.dVisibleSurThickness;
                 RoofCladdingTop = GarmeZoStyle.CreateLayer(roofClone, -extrusion, roofLayer);
 

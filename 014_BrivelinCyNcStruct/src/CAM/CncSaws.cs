@@ -14,6 +14,23 @@ namespace Brivelin.CyNcStruct.CAM
     /// </summary>
     public class CncSaws
     {
+        /// <summary>
+        /// Art eines Schnitts: mit einer Ebene oder als Kerbe aus zweien.
+        /// </summary>
+        public enum eVCutTyp
+        {
+            SINGLE,
+            DOUBLE
+        }
+
+        /// <summary>
+        /// Wie CNC_PlaceSaw; cutType benennt die Art, die die gegebenen Ebenen schon festlegen.
+        /// </summary>
+        public static NcNode CNC_PlaceSaw(NcNode node, Vector3 point, PlanePN plane1, PlanePN plane2, double distance, bool addCut, eVCutTyp cutType)
+        {
+            return CNC_PlaceSaw(node, point, plane1, plane2, distance, addCut);
+        }
+
         public static NcNode CNC_PlaceSaw(NcNode node, Vector3 point, PlanePN plane)
         {
             return CNC_PlaceSaw(node, point, plane, null, 0.0, false);

@@ -930,7 +930,7 @@ namespace Brivelin.CyAEC.Elements.Roof
                 // An empty texture transform list is filled first, so the index check that follows
                 // can match.
                 if (roofProps.TextureTransformList.Count < 1)
-                    roofProps.FixTextureTransformList();
+                    roofProps._checkMaterialSize();
 
                 if (sceneNode.SolidMaterialIndex < roofProps.TextureTransformList.Count)
                     sceneNode.TextureTransform.CopyValuesFrom(roofProps.TextureTransformList[sceneNode.SolidMaterialIndex]);
@@ -2297,7 +2297,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 
 
                     RoofPrincipalCorniceDetails cornice = new RoofPrincipalCorniceDetails(this);
-                    bool ok = cornice.CreateSchematic(claddingTree.Root);
+                    bool ok = cornice.CreateEaveBoardNodes(claddingTree.Root);
 
                     foreach (SolidObj so in claddingTree.CreateSolids(null))
                     {

@@ -711,6 +711,24 @@ namespace Brivelin.CyAEC.Elements.Roof
         }
 
         /// <summary>
+        /// The surfaces of the given roof layer (e.g. the cladding's bottom) that belong to this
+        /// crease; empty without a roof.
+        /// </summary>
+        public Poly3List GetSurfaces(GarmeZoStyle layer)
+        {
+            Poly3List surfaces = new Poly3List();
+            AECRoofElement roof = ParentRoof;
+            if (roof == null || layer == null)
+                return surfaces;
+            foreach (Poly3 polygon in roof.GetRoofPolygons(layer))
+            {
+                if (GetCreaseDataRef(polygon) == this)
+                    surfaces.Add(polygon);
+            }
+            return surfaces;
+        }
+
+        /// <summary>
         /// The crease whose engine crease made the given roof surface; null for other polygons.
         /// </summary>
         public static RoofCrease GetCreaseDataRef(Poly3 polygon)

@@ -35,10 +35,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// <summary> The living surface colour </summary>
 		LivingSurface,	
 		/// <summary> the outside surface colour </summary>
-		OuterSurface,
-		// names of another version
-		RoofRidge = RidgeTile,
-		GutterOuter = RainGutter
+		OuterSurface
 	};
 	#endregion
 

@@ -475,11 +475,11 @@ namespace Brivelin.CyAEC.Elements.Roof
 
 			// Ridge and outer gutter textures are turned by 90° about Z; the index check skips the
 			// rotation when the enum value is 0 or no transform exists for it.
-			int id = (int)RoofMaterial.RoofRidge;
+			int id = (int)RoofMaterial.RidgeTile;
 			if (id > 0 && id < trans3DColl.Count)
 				trans3DColl[id].Matrix.InitZRotated(Util.HalfPI);
 
-			id = (int)RoofMaterial.GutterOuter;
+			id = (int)RoofMaterial.RainGutter;
 			if (id > 0 && id < trans3DColl.Count)
 				trans3DColl[id].Matrix.InitZRotated(Util.HalfPI);
 		}
