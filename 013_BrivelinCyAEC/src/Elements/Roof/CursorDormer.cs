@@ -180,7 +180,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 				return;
 			}
 
-			DormerToolBase.T(Tool, ref point);
+			DormerToolBase.transferPointToDormerTool(Tool, ref point);
 
 			ViewMap3D viewMap3D = viewMap as ViewMap3D;
 			if (null != viewMap3D)

@@ -25,6 +25,17 @@ namespace Brivelin.CyAEC.Elements.Roof
         }
 
         /// <summary>
+        /// The crease's reference line: along its section's base line, at the crease's position
+        /// in its roof plane.
+        /// </summary>
+        public static RayXYZ GetRefline(this GarmeZoCreaseBase crease)
+        {
+            Matrix34 matrix = crease.ComputeMatrix();
+            double length = (crease.ParentSection != null && crease.ParentSection.BaseLine != null) ? crease.ParentSection.BaseLine.Length : 1.0;
+            return new RayXYZ(false, matrix.Origin, matrix.MultNormalNotNormalize(new Vector3(length, 0.0, 0.0)));
+        }
+
+        /// <summary>
         /// The edges of all surfaces of the crease.
         /// </summary>
         public static RayXYZArray GetEdges(this GarmeZoCreaseBase crease, bool withHoles)

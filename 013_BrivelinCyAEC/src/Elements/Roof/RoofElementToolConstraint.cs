@@ -174,7 +174,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 					{
 						// Without a line, a roof window that is not placed by picking
 						// intersections has nowhere valid to sit.
-						if (roofWin.RoofWindowProps.HeightPosition != BaseRoofWindowProperties.HeightPositionType.Variable)
+						if (roofWin.RoofWindowProps.HeightPosition != Brivelin.CyAEC.Elements.Openings.BaseRoofWindowProperties.HeightPositionType.Variable)
 						{
 							validPosition = false;
 						}
@@ -451,7 +451,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 				{
 					// An insertion line is built only when the height is not picked from
 					// intersections; otherwise insertionLine stays null.
-					if (bw.RoofWindowProps.HeightPosition != BaseRoofWindowProperties.HeightPositionType.Variable)
+					if (bw.RoofWindowProps.HeightPosition != Brivelin.CyAEC.Elements.Openings.BaseRoofWindowProperties.HeightPositionType.Variable)
 					{
 						double z;
 						if (bw.Foil != null)

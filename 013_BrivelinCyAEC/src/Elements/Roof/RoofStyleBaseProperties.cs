@@ -301,7 +301,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 				foreach (RoofSection roofSection in mainSections)
 					if (roofSection.mTheDormers != null)
 						foreach(BaseDormer dormer in roofSection.mTheDormers)
-							 result.AddRange(dormer.aax());
+							 result.AddRange(dormer.DetermineDormerRoofSections());
 			}
 
 			return result;
