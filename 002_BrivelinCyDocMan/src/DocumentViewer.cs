@@ -8,6 +8,7 @@ using Infragistics.Win.UltraWinTree;
 using Infragistics.Win.UltraWinToolbars;
 using Brivelin.CyCore;
 using Brivelin.CyCore.UndoRedo;
+using Settings = Brivelin.CyCore.Settings;
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Model;
 using Application = Brivelin.CyCore.Application;

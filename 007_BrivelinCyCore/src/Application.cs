@@ -1558,6 +1558,12 @@ namespace Brivelin.CyCore
 			}
 		}
 		/// <summary>
+		/// The component that keeps the program to one usage mode (the main program is then an
+		/// editor only); none is set unless a part sets one.
+		/// </summary>
+		public static object UsageModeComponent { get; set; }
+
+		/// <summary>
 		/// returns true as long as the window is open
 		/// </summary>
 		///

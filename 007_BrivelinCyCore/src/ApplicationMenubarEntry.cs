@@ -8,6 +8,8 @@ namespace Brivelin.CyCore
 		/// <summary>
 		/// Only member; value zero is what the menubar parameter of MenuebarAddTool selects.
 		/// </summary>
-		views = 0
+		views = 0,
+		// The tools menu, the one MenubarAddTool of the main program supports.
+		TOOLS
 	}
 }

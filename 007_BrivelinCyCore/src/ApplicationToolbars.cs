@@ -12,6 +12,9 @@ namespace Brivelin.CyCore
 		Window = 1,
 		View3D = 2,
 		// Named by the main program's toolbar lookups (008).
-		GraphicToolList = 3
+		GraphicToolList = 3,
+		// Named by ToolbarAddTool of the main program (another version's toolbars).
+		AnalysisToolBar,
+		IntervalToolBar
 	}
 }

@@ -27,6 +27,11 @@ namespace Brivelin.CyCore
       /// </summary>
       Point             WCtoDC(Vector3 worldPoint);
 
+      /// <summary>
+      /// True while the view is in the middle of a tool's work (the main program asks it of its views).
+      /// </summary>
+      bool              IsTransient { get; }
+
 
       /// <summary>
       /// The overload without Graphics has to obtain its own drawing surface.

@@ -45,6 +45,21 @@ namespace Brivelin.CyCore
       CHOOSING           = 65536,
       Snapping           = 131072,
 
+      // Named by the main program's modification buttons of another version (008 MDIParent.3.cs);
+      // no object of this version allows them.
+      None               = 0,
+      Combine            = 262144,
+      ArteryHeartCouplingOut = 524288,
+      Geometry           = 1048576,
+      SelectionSimple    = 2097152,
+      SelectionGroup     = 4194304,
+      Combined           = 8388608,
+      MarkerA            = 16777216,
+      MarkerV            = 33554432,
+      All                = 67108864,
+      ID                 = 134217728,
+      RelAll             = 268435456,
+
    }
  
 }

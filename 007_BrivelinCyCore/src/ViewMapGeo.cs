@@ -1244,6 +1244,18 @@ namespace Brivelin.CyCore
         /// <summary>
         /// ToolStack Object of view
         /// </summary>
+        /// <summary>
+        /// True while a tool of the document is running.
+        /// </summary>
+        public virtual bool IsTransient
+        {
+            get
+            {
+                ToolStack toolStack = this.View != null && this.View.Document != null ? this.View.Document.ToolStack : null;
+                return toolStack != null && !toolStack.IsEmpty;
+            }
+        }
+
         public virtual ToolStack ToolStack
         {
             get

@@ -15,20 +15,14 @@ namespace Brivelin.CyApp
     using Infragistics.Win.UltraWinStatusBar;
     using Brivelin.CyCore;
     using Brivelin.CyCore.PlugIn;
-    using Brivelin.CyCore.Visualization;
-    using Brivelin.CyCore.Visualization.Information;
-    using Brivelin.CyCore.Customizable;
-    using Brivelin.CyCore.Simulation;
-    using Brivelin.CyCore.Properties;
     using Brivelin.CyCore.Collections;
     using Brivelin.CyGUI;
     using Brivelin.CyGUI.Controls;
-    using Brivelin.CyGUI.Dialogs;
-    using Brivelin.CyGUI.Views;
     using Brivelin.CyMath;
     using Brivelin.CyDocMan;
     using Brivelin.CyAEC;
     using Brivelin.PrilaZo;
+    using SimpleObjList = System.Collections.Generic.List<System.Collections.Generic.KeyValuePair<Infragistics.Win.UltraWinToolbars.ToolBase, Brivelin.CyCore.PlugIn.ToolsData>>;
 
     #endregion
 
@@ -101,7 +95,7 @@ namespace Brivelin.CyApp
             {
                 tool = new ButtonTool(buttonDescriptor.ButtonGuid.ToString());
             }
-            else if (buttonDescriptor.ButtonType == ButtonType.DropDownButton)
+            else if (buttonDescriptor.ButtonType == ButtonType.PopupButton)
             {
                 tool = new PopupMenuTool(buttonDescriptor.ButtonGuid.ToString());
             }
@@ -178,19 +172,19 @@ namespace Brivelin.CyApp
                 {
                     if (toolBase.Key == MyResources.GetString("MDIParent_ToolBase_Move"))
                     {
-                        ModificationsMoveTool(toolBase, FlagSet.AnyFlagsSet(modif, Modifications.PosX | Modifications.PosY));
+                        ModificationsMoveTool(toolBase, FlagSet.AnyFlagsSet(modif, Modifications.MoveX | Modifications.MoveY));
                     }
                     else if (toolBase.Key == MyResources.GetString("MDIParent_ToolBase_Rotate") || toolBase.Key == MyResources.GetString("MDIParentForm_ToolBase_RotateRadians"))
                     {
-                        ModificationsMoveTool(toolBase, FlagSet.AnyFlagsSet(modif, Modifications.Rot));
+                        ModificationsMoveTool(toolBase, FlagSet.AnyFlagsSet(modif, Modifications.RotateZ));
                     }
                     else if (toolBase.Key == MyResources.GetString("MDIParentForm_ToolBase_ResizeScale") || toolBase.Key == MyResources.GetString("MDIParentForm_ToolBase_ResizeSize"))
                     {
-                        ModificationsMoveTool(toolBase, FlagSet.AnyFlagsSet(modif, Modifications.ScaleX | Modifications.ScaleY));
+                        ModificationsMoveTool(toolBase, FlagSet.AnyFlagsSet(modif, Modifications.Transform));
                     }
                     else if (toolBase.Key == MyResources.GetString("MDIParentForm_ToolBase_ReflectX") || toolBase.Key == MyResources.GetString("MDIParentForm_ToolBase_ReflectY"))
                     {
-                        ModificationsMoveTool(toolBase, FlagSet.AnyFlagsSet(modif, Modifications.Reflection));
+                        ModificationsMoveTool(toolBase, FlagSet.AnyFlagsSet(modif, Modifications.MirrorByAxis));
                     }
                     else if (toolBase.Key == MyResources.GetString("MDIParent_ToolBase_HowemenuitemCaption5") || toolBase.Key == MyResources.GetString("MDIParent_ToolBase_HowemenuitemCaption6") || toolBase.Key == MyResources.GetString("MDIParent_ToolBase_FlipHorizontal") || toolBase.Key == MyResources.GetString("MDIParent_ToolBase_FlipVertical"))
                     {
@@ -360,7 +354,7 @@ namespace Brivelin.CyApp
 
             switch (menuEntry.Category)
             {
-                case MenuCategories.PlugInFileMenu:
+                case MenuCategories.File:
                     if (this.au == null)
                     {
                         this.au = new StringObjectDictionary();
@@ -528,7 +522,7 @@ namespace Brivelin.CyApp
                 {
                     // retrieve the toolbase and the dictionary containing the appropriate tools:
                     buttonTool = toolBase as StateButtonTool;
-                    foreach (KeyValuePair<ToolBase, SimpleObjList> temp in this.ay)
+                    foreach (KeyValuePair<ToolBase, SimpleObjList> temp in this._toolsHandlers)
                     {
                         if (temp.Key.Key == toolBase.Key)
                         {
@@ -557,7 +551,7 @@ namespace Brivelin.CyApp
                 this.cf.Tools.AddTool(buttonTool.Key);
 
                 docBarModifications = new SimpleObjList();
-                this.ay.Add(new KeyValuePair<ToolBase, SimpleObjList>(buttonTool, docBarModifications));
+                this._toolsHandlers.Add(new KeyValuePair<ToolBase, SimpleObjList>(buttonTool, docBarModifications));
             }
 
             if (tool == null)
@@ -577,7 +571,7 @@ namespace Brivelin.CyApp
             newTool.SharedProps.Caption = tool.ToolName;
             newTool.SharedProps.CustomizerCaption = tool.ToolName;
             newTool.SharedProps.Enabled = false;
-            if (tool.DisplayStyle == ToolsData.ToolStyle.TextAndImage)
+            if (tool.DisplayStyle == ToolsData.ToolStyle.ImageAndText)
             {
                 newTool.SharedProps.DisplayStyle = Infragistics.Win.UltraWinToolbars.ToolDisplayStyle.ImageAndText;
             }
@@ -587,7 +581,7 @@ namespace Brivelin.CyApp
 
             docBarModifications.Add(new KeyValuePair<ToolBase, ToolsData>(newTool, tool));
 
-            UtilDeserialization.SetToolBarSetting(tool.ToolID.ToString(), tool.ToolBarSetting, this.MainToolbarsManager.Tools);
+            A.ToolBarSettingsApplier.ApplySetting(tool.ToolID.ToString(), tool.ToolBarSetting, this.MainToolbarsManager.Tools);
         }
 
         /// <summary>
@@ -707,7 +701,7 @@ namespace Brivelin.CyApp
                     return;
                 }
 
-                AddToolInformation(toolImage, toolDescriptor, position, toolbar, tool, newAppearance);
+                AddToolToCollection(toolImage, toolDescriptor, position, toolbar, tool, newAppearance);
             }
             catch (Exception ex)
             {

@@ -47,6 +47,14 @@ namespace Brivelin.CyApp
 			am.Clear();
 		}
 
+		/// <summary>
+		/// Enables a modification button of the main toolbar when the selection allows its change.
+		/// </summary>
+		private void ModificationsMoveTool(ToolBase tool, bool enabled)
+		{
+			tool.SharedProps.Enabled = enabled;
+		}
+
 		private void ResetModificationToolbarButtons() { }
 		private void ShowTabGroupHeaders() { }
 		private void ZL() { ShowTabGroupHeaders(); }

@@ -11,6 +11,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
 
     public partial class TabGroupSettings { public TabCloseButtonLocation CloseButtonLocation { get; set; } }
     public partial class TabSettings { public TabCloseButtonAlignment CloseButtonAlignment { get; set; } }
+    public partial class MdiTabSettings : TabSettings { }
 
     /// <summary>Shows each MDI child of the parent as a tab above the client area; picking a tab activates its child,
     /// which fills the client area.</summary>

@@ -21,6 +21,10 @@ namespace Brivelin.CyCore.PlugIn
 		/// SubMenuCategories values are this number times ten plus an offset, for example Help 70
 		/// gives PlugInHelp 710.
 		/// </summary>
-		Help		= 70			
+		Help		= 70,
+		// Named by the main program's plug-in menu entries of another version (008 MDIParent.3.cs).
+		PlugInAnalysisMenu,
+		PlugInIntervalMenu,
+		PlugInWizardMenu			
 	}
 }

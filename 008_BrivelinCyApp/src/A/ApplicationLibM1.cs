@@ -734,7 +734,7 @@ namespace Brivelin.CyApp
 			{
 				if (e.Control)
 				{
-					DialogResult result = Brivelin.CyCore.Application.Settings.ShowDialog(Brivelin.CyCore.Application.MDIWindow, DialogCreateFlags.Modal | DialogCreateFlags.Snap, ApplicationSettings.ApplicationSettingsPageType.Dialog_2D);
+					DialogResult result = Brivelin.CyCore.Application.Settings.ShowDialog(Brivelin.CyCore.Application.MDIWindow, DialogCreateFlags.Modal | DialogCreateFlags.Snap); // this version's dialog has no page type: it opens at its first page
 					e.Handled = true;
 					return;
 				}
