@@ -55,17 +55,72 @@ namespace Brivelin.CyApp
 			tool.SharedProps.Enabled = enabled;
 		}
 
-		private void ResetModificationToolbarButtons() { }
+		/// <summary>
+		/// No modification tool stays checked when the selection mode starts again.
+		/// </summary>
+		private void ResetModificationToolbarButtons()
+		{
+			foreach (ToolBase tool in cb.Tools)
+			{
+				StateButtonTool stateTool = tool as StateButtonTool;
+				if (stateTool != null && stateTool.Checked)
+					stateTool.Checked = false;
+			}
+		}
+
+		/// <summary>
+		/// The 3D view toggles follow the active view once the settings toggles are synced.
+		/// </summary>
+		private void WL()
+		{
+			View3D view3D = ActiveMdiChild as View3D;
+			SetCurrentViewToggles(view3D != null, view3D != null ? view3D.ViewMap as Brivelin.CyCore.ViewMap3D : null);
+		}
+
+		/// <summary>
+		/// The tab-info toggle of the window toolbar is turned off.
+		/// </summary>
+		private void MultiTabInfoOff()
+		{
+			StateButtonTool tabInfoTool = bv.Tools[Util.LocalSVRM(Util.TAB_INFO_ID)] as StateButtonTool;
+			if (tabInfoTool != null && tabInfoTool.Checked)
+				tabInfoTool.Checked = false;
+		}
+
+		/// <summary>
+		/// A foil picked in the foils menu: the checked foil tool's click runs.
+		/// </summary>
+		private void FireToolClick()
+		{
+			foreach (ToolBase tool in cf.Tools)
+			{
+				StateButtonTool foilTool = tool as StateButtonTool;
+				if (foilTool != null && foilTool.Checked)
+				{
+					ev(foilTool, MouseButtons.Left);
+					return;
+				}
+			}
+		}
+
+		/// <summary>
+		/// The main toolbar is hidden when none of its tools is visible, as the other toolbars are.
+		/// </summary>
+		private void MainToolsShowHide()
+		{
+			HandlePlugInToolbarPersistenceAndVisibility(bz);
+		}
+
+		// The tab-group, skin, HTML and MGL toolbar helpers below belong to a version of the window
+		// whose tools (TAB_INFO_ID, SCRUB_TIME_ID, the HTML and MGL toolbars) and skin settings no
+		// file makes; the command line files are opened at the start and asked to be saved with
+		// the other documents when the window closes. They change nothing here (README).
 		private void ShowTabGroupHeaders() { }
 		private void ZL() { ShowTabGroupHeaders(); }
-		private void WL() { }
 		private void TabGroupsShowHideToggle(ToolBase tool, MouseButtons button) { }
-		private void MultiTabInfoOff() { }
-		private void FireToolClick() { }
 		private object GetActiveTabTool(ToolBase tool) { return null; }
 		private void RegisterCategoryTools() { }
 		private void UpdateSkinColors() { }
-		private void MainToolsShowHide() { }
 		private void InitializeHTMLToolbar() { }
 		private void ShowMGLToolbars() { }
 		private void SaveCommandLineFiles() { }
