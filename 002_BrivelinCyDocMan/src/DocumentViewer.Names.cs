@@ -1,0 +1,22 @@
+using Infragistics.Win.UltraWinToolbars;
+using Infragistics.Win.UltraWinTree;
+
+namespace Brivelin.CyDocMan
+{
+	/// <summary>
+	/// The tree, toolbars manager and dock areas of DocumentViewer.cs under the names
+	/// InitializeComponent (DocumentViewer.6.cs) and the other parts set and read.
+	/// </summary>
+	public partial class DocumentViewer
+	{
+		private UltraTree Tree { get { return ultraTree1; } set { ultraTree1 = value; } }
+		private UltraTree ultraTree { get { return ultraTree1; } }
+		private UltraTree m_tree { get { return ultraTree1; } }
+		private UltraToolbarsManager UltraToolbarsManager { get { return hierarchyTBManager; } set { hierarchyTBManager = value; } }
+		private UltraToolbarsManager ultraToolbarsManager { get { return hierarchyTBManager; } }
+		private UltraToolbarsDockArea ToolbarDock { get { return hierarchyToolbarsDockAreaTop; } set { hierarchyToolbarsDockAreaTop = value; } }
+		private UltraToolbarsDockArea leftDockingArea { get { return hierarchyToolbarsDockAreaLeft; } set { hierarchyToolbarsDockAreaLeft = value; } }
+		private UltraToolbarsDockArea rightDockingArea { get { return hierarchyToolbarsDockAreaRight; } set { hierarchyToolbarsDockAreaRight = value; } }
+		private UltraToolbarsDockArea lowerDockingArea { get { return hierarchyToolbarsDockAreaBottom; } set { hierarchyToolbarsDockAreaBottom = value; } }
+	}
+}
