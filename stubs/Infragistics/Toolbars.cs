@@ -247,6 +247,7 @@ namespace Infragistics.Win.UltraWinToolbars
         public int DockedColumn { get; set; }
         public int DockedRow { get; set; }
         public bool IsMainMenuBar { get; set; }
+        public bool IsStockToolbar { get; set; }
         public bool Visible { get { return visible; } set { visible = value; Manager?.RequestRefresh(); } }
         public override ToolsCollection Tools { get; }
         public ToolsCollection NonInheritedTools { get { return Tools; } }
@@ -316,6 +317,21 @@ namespace Infragistics.Win.UltraWinToolbars
 
         public void BeginInit() { }
         public void EndInit() { RequestRefresh(); }
+
+        /// <summary>A right click on the control shows the pop-up menu tool of the key as its context menu.</summary>
+        public void SetContextMenuUltra(Control control, string key)
+        {
+            if (contextMenuKeys.ContainsKey(control)) { contextMenuKeys[control] = key; return; }
+            contextMenuKeys[control] = key;
+            control.MouseUp += (s, e) =>
+            {
+                string menuKey;
+                if (e.Button != MouseButtons.Right || !contextMenuKeys.TryGetValue(control, out menuKey) || menuKey == null || areas.Count == 0) return;
+                var popup = Tools[menuKey] as PopupMenuTool;
+                if (popup != null) areas[0].ShowPopup(popup, control, e.Location);
+            };
+        }
+        private readonly Dictionary<Control, string> contextMenuKeys = new Dictionary<Control, string>();
 
         internal void Attach(UltraToolbarsDockArea area) { if (!areas.Contains(area)) areas.Add(area); RequestRefresh(); }
 
@@ -511,6 +527,14 @@ namespace Infragistics.Win.UltraWinToolbars
         }
 
         private bool HasVisible(ToolsCollection tools) { return tools.Exists(t => SharedOf(t).Visible); }
+
+        /// <summary>The tools of a pop-up menu as a context menu shown at a point of a control.</summary>
+        internal void ShowPopup(PopupMenuTool popup, Control control, Point location)
+        {
+            var menu = new ContextMenuStrip();
+            AddMenuItems(menu.Items, RootOf(popup).Tools);
+            if (menu.Items.Count > 0) menu.Show(control, location);
+        }
 
         private SharedProps SharedOf(ToolBase t) { return (manager.Tools[t.Key] ?? t).SharedPropsInternal; }
 

@@ -79,6 +79,44 @@ namespace Infragistics.Win.UltraWinTree
             }
         }
         internal Override OverrideOrNull { get { return nodeOverride; } }
+        /// <summary>Images shown left of the text; the first one is the node's image where its own appearance has none.</summary>
+        public NodeImagesCollection LeftImages { get { return leftImages ?? (leftImages = new NodeImagesCollection(() => Control?.RequestImages())); } }
+        internal NodeImagesCollection LeftImagesOrNull { get { return leftImages; } }
+        private NodeImagesCollection leftImages;
+        private TreeNodeCollection hiddenFrom;
+        private int hiddenIndex;
+        /// <summary>A hidden node leaves its collection and comes back at its place when shown again.</summary>
+        public bool Visible
+        {
+            get { return hiddenFrom == null; }
+            set
+            {
+                if (value == Visible) return;
+                if (!value)
+                {
+                    TreeNodeCollection owner = base.Parent != null ? base.Parent.Nodes : TreeView?.Nodes;
+                    if (owner == null) return;
+                    hiddenIndex = Index;
+                    Remove();
+                    hiddenFrom = owner;
+                }
+                else
+                {
+                    hiddenFrom.Insert(Math.Min(hiddenIndex, hiddenFrom.Count), this);
+                    hiddenFrom = null;
+                }
+            }
+        }
+    }
+
+    /// <summary>The left images of a tree node.</summary>
+    public class NodeImagesCollection
+    {
+        private readonly List<object> images = new List<object>();
+        private readonly Action changed;
+        internal NodeImagesCollection(Action changed) { this.changed = changed; }
+        public int Add(object image) { images.Add(image); changed?.Invoke(); return images.Count - 1; }
+        internal object First { get { return images.Count > 0 ? images[0] : null; } }
     }
 
     /// <summary>The child nodes of a tree or a node, as UltraTreeNode.</summary>
@@ -232,7 +270,7 @@ namespace Infragistics.Win.UltraWinTree
                 var u = t as UltraTreeNode;
                 var o = u?.OverrideOrNull;
                 if (o != null && o.NodeStyle == NodeStyle.CheckBox) anyCheck = true;
-                var img = (o?.NodeImage ?? treeOverride.NodeImage) as Image;
+                var img = (o?.NodeImage ?? u?.LeftImagesOrNull?.First ?? treeOverride.NodeImage) as Image;
                 var sel = (o?.SelectedImage ?? treeOverride.SelectedImage) as Image ?? img;
                 t.ImageKey = KeyOf(img);
                 t.SelectedImageKey = KeyOf(sel);
