@@ -269,6 +269,11 @@ namespace Brivelin.CyApp
 			PopupMenuTool window = Popup(9804, this.bt);
 			Add(window, State(6020, false), Button(9878), Button(9921), Button(9954), Button(10001));
 			Add(this.bv, State(6020, false), Button(9921), Button(9954), Button(10001));
+			// the tab-info toggle UpdateToolsVisibility enables for 2D views (keyed as it looks it up)
+			StateButtonTool tabInfo = new StateButtonTool(Util.LocalSVRM(Util.TAB_INFO_ID));
+			tabInfo.SharedProps.Caption = ResourceHelper.GetString(Util.TAB_INFO_ID);
+			this.MainToolbarsManager.Tools.Add(tabInfo);
+			Add(this.bv, tabInfo);
 
 			// Help
 			PopupMenuTool help = Popup(6296, this.bt);
