@@ -67,7 +67,7 @@ namespace Brivelin.CyDocMan
 			else
 			{
 				Application.ActiveViewMap.ActiveFoil = BFoil;
-				Application.ActiveViewMap.UpdateView( ViewUpdateReason.FoilChange, null );
+				Application.ActiveViewMap.UpdateView( ViewUpdateReason.InvalidateView, null );
 			}
 		}
 
@@ -408,7 +408,7 @@ namespace Brivelin.CyDocMan
 					newBuilding, storyProperties,
 					newBuilding.Props.BaseLevel, true );
 				document.Insert( (BaseObject) firstStory, environment.Foil,
-					Document.UndoMode.NotUndoable );
+					Document.UndoMode.None );
 
 				environment.AddBuilding( newBuilding );
 				newBuilding.AddStory( firstStory );
@@ -620,7 +620,7 @@ namespace Brivelin.CyDocMan
 				}
 
 				// BFoil must be added to the document in order to be activated :
-				story.Document.Insert( newFoil, null, Document.UndoMode.Undoable );
+				story.Document.Insert( newFoil, null, Document.UndoMode.CreateItem );
 				story.AddFoil( newFoil );
 				( story.Parent as BBuilding ).CurrentStory = story;
 
@@ -700,7 +700,7 @@ namespace Brivelin.CyDocMan
 				p_node.Parent.Nodes.Remove( p_node );
 
 				// Elimine le building de l'environment
-                environment.RemoveBuilding( building, Document.UndoMode.Undoable );
+                environment.RemoveBuilding( building, Document.UndoMode.CreateItem );
 				updateTreeByNode( environment.Document );
 			}
 			else if ( p_node.Tag is BStory )
@@ -814,7 +814,7 @@ namespace Brivelin.CyDocMan
 					parentNode.Nodes.Remove( p_node );
 
 					// Suppress the foil from the document :
-					story.RemoveFoil( foil, false, Document.UndoMode.Undoable );
+					story.RemoveFoil( foil, false, Document.UndoMode.CreateItem );
 					story.Document.Remove( foil );
 					updateTreeByNode( story.Document );
 				}

@@ -815,7 +815,7 @@ namespace Brivelin.CyDocMan
 					string viewNameL = viewL.ViewMap.ViewFoil.ViewName;
 					string newViewNameL = e.TreeNode.Text + Document.docNameViewNameSeperator + viewNameL;
 					viewL.ViewName = newViewNameL;
-					viewL.ViewMap.UpdateView(ViewUpdateReason.VE_Custom, viewL.ViewMap);
+					viewL.ViewMap.UpdateView(ViewUpdateReason.InvalidateView, viewL.ViewMap);
 				}
 				Application.MDIParent.UpdateTitleBar();
 
@@ -835,7 +835,7 @@ namespace Brivelin.CyDocMan
 				// that is already in progress.
 				if (DocumentL.DocUndoManager.CurrentEntry == null)
 				{
-					DocumentL.DocUndoManager.AddOneEntry(UndoManager.UndoType.UE_Property, BViewL);
+					DocumentL.DocUndoManager.AddOneEntry(UndoManager.UndoType.Changed, BViewL);
 				}
 
 				// Set view name
@@ -860,7 +860,7 @@ namespace Brivelin.CyDocMan
 
 				BViewL.ViewName = newViewName;
 				ViewL.ViewName = e.TreeNode.Text;
-				ViewL.ViewMap.UpdateView(ViewUpdateReason.VE_Custom, ViewL.ViewMap);
+				ViewL.ViewMap.UpdateView(ViewUpdateReason.InvalidateView, ViewL.ViewMap);
 
 				// Refresh all nodes.
 				UpdateDocumentNode(DocumentL);
@@ -888,7 +888,7 @@ namespace Brivelin.CyDocMan
 				{
 					if (foilL.Document.DocUndoManager.CurrentEntry == null)
 					{
-						foilL.Document.DocUndoManager.AddOneEntry(UndoManager.UndoType.UE_Property, foilL);
+						foilL.Document.DocUndoManager.AddOneEntry(UndoManager.UndoType.Changed, foilL);
 					}
 
 					foilL.Name = e.TreeNode.Text;
