@@ -129,7 +129,7 @@ namespace Brivelin.CyDocMan
             this.AddBaseObject(dwgNode, true, (Image)ResourceHelper.LoadBitmap("GroupObjectPlus.png"), group, DefaultableBoolean.True);
             // Layer nodes are still built when the toolbar setting is off, only hidden, so turning
             // it on needs no rebuild.
-            if (this.n != Settings.eToolBarSetting.enabled)
+            if (this.n != Settings.eToolBarSetting.visible)
                 dwgNode.Visible = false;
             else dwgNode.Visible = true;
             dwgNode.CheckedState = CheckState.Checked;
@@ -229,7 +229,7 @@ namespace Brivelin.CyDocMan
                 envNode = ftNode.Nodes.Add(s, building.Props.ObjectName);
 
             this.AddBaseObject(envNode, true, (Image)ResourceHelper.LoadBitmap("BuildingPlus.png"), building, DefaultableBoolean.True);
-            if (n != Settings.eToolBarSetting.enabled)
+            if (n != Settings.eToolBarSetting.visible)
                 envNode.Visible = false;
             else envNode.Visible = true;
 

@@ -18,5 +18,11 @@ namespace Brivelin.CyDocMan
 		private UltraToolbarsDockArea leftDockingArea { get { return hierarchyToolbarsDockAreaLeft; } set { hierarchyToolbarsDockAreaLeft = value; } }
 		private UltraToolbarsDockArea rightDockingArea { get { return hierarchyToolbarsDockAreaRight; } set { hierarchyToolbarsDockAreaRight = value; } }
 		private UltraToolbarsDockArea lowerDockingArea { get { return hierarchyToolbarsDockAreaBottom; } set { hierarchyToolbarsDockAreaBottom = value; } }
+		private UltraToolbarsManager c { get { return hierarchyTBManager; } }
+		// The owner of the viewer's dialogs.
+		private System.Windows.Forms.IWin32Window b { get { return this; } }
+		// The new-view tools' setting (2D and 3D merged, OnLayoutChanged); building and layer nodes
+		// show while it is visible.
+		private Brivelin.CyCore.Settings.eToolBarSetting n = Brivelin.CyCore.Settings.eToolBarSetting.visible;
 	}
 }

@@ -23,8 +23,15 @@ namespace Infragistics.Win.UltraWinToolbars
         public Appearance AppearanceOnToolbar { get; set; }
     }
 
+    /// <summary>The appearances a tool's properties hold, shared or of one instance.</summary>
+    public class ToolPropsBase
+    {
+        public AppearancesHolder AppearancesSmall { get; } = new AppearancesHolder();
+        public AppearancesHolder AppearancesLarge { get; } = new AppearancesHolder();
+    }
+
     /// <summary>What all instances of one tool (one key) share.</summary>
-    public class SharedProps
+    public class SharedProps : ToolPropsBase
     {
         internal ToolBase Root;
         private string caption = "";
@@ -40,8 +47,6 @@ namespace Infragistics.Win.UltraWinToolbars
         public string StatusText { get; set; }
         public string Category { get; set; }
         public ToolDisplayStyle DisplayStyle { get; set; }
-        public AppearancesHolder AppearancesSmall { get; } = new AppearancesHolder();
-        public AppearancesHolder AppearancesLarge { get; } = new AppearancesHolder();
         public Shortcut Shortcut { get; set; }
         private void Changed() { Root?.Manager?.RequestRefresh(); }
     }

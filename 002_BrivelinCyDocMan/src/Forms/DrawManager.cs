@@ -250,7 +250,7 @@ namespace Brivelin.CyDocMan.Forms
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.DebugError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }
         }
         
@@ -266,7 +266,7 @@ namespace Brivelin.CyDocMan.Forms
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.DebugError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }
         }
 
@@ -288,7 +288,7 @@ namespace Brivelin.CyDocMan.Forms
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.DebugError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }
         }
 
@@ -302,7 +302,7 @@ namespace Brivelin.CyDocMan.Forms
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.DebugError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }
         }
 
@@ -329,7 +329,7 @@ namespace Brivelin.CyDocMan.Forms
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.DebugError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }
         }
 
@@ -345,7 +345,7 @@ namespace Brivelin.CyDocMan.Forms
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.DebugError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }
         }
 
@@ -357,7 +357,7 @@ namespace Brivelin.CyDocMan.Forms
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.DebugError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }
         }
         
@@ -378,7 +378,7 @@ namespace Brivelin.CyDocMan.Forms
             }
             catch (Exception ex)
             {
-                Logging.Log(this, ex.StackTrace, LoggingType.DebugError);
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }            
         }
 
