@@ -135,9 +135,9 @@ namespace Brivelin.CyDocMan
 			this.Tree.Name = A.KA.L(1070);
 			_Override1.NodeDoubleClickAction = Infragistics.Win.UltraWinTree.NodeDoubleClickAction.ToggleExpansion;
 			this.Tree.Override = _Override1;
-            this.Tree.AfterSelect += new Infragistics.Win.UltraWinTree.AfterNodeSelectEventHandler(Document_Selected);
-			this.Tree.AfterLabelEdit += new Infragistics.Win.UltraWinTree.AfterNodeChangedEventHandler(Name_Renamed);
-			this.Tree.MouseDown += new System.Windows.Forms.MouseEventHandler(this.treeView1_MouseDown);
+            this.Tree.AfterSelect += new Infragistics.Win.UltraWinTree.AfterNodeSelectEventHandler(this.RaiseAfterSelect);
+			this.Tree.AfterLabelEdit += new Infragistics.Win.UltraWinTree.AfterNodeChangedEventHandler(this.RaiseAfterLabelEdit);
+			this.Tree.MouseDown += new System.Windows.Forms.MouseEventHandler(this.RaiseMouseDown);
 			this.Tree.AfterCollapse += new Infragistics.Win.UltraWinTree.AfterNodeChangedEventHandler(this.Tree_AfterCollapse);
 			this.Tree.AfterExpand += new Infragistics.Win.UltraWinTree.AfterNodeChangedEventHandler(this.Tree_AfterExpand);
 			this.Tree.DoubleClick += new System.EventHandler(this.Tree_DoubleClick);
@@ -591,7 +591,7 @@ namespace Brivelin.CyDocMan
             CancelChangesPopButton3});
 			this.UltraToolbarsManager.UseFlatMode = Infragistics.Win.DefaultableBoolean.True;
 			this.UltraToolbarsManager.UseOsThemes = Infragistics.Win.DefaultableBoolean.False;
-			this.UltraToolbarsManager.ToolClick += new Infragistics.Win.UltraWinToolbars.ToolClickEventHandler(UltraToolbarsManager_ToolClick);
+			this.UltraToolbarsManager.ToolClick += new Infragistics.Win.UltraWinToolbars.ToolClickEventHandler(this.RaiseToolClick);
 			// 
 			// rightDockingArea
 			// 

@@ -16,7 +16,11 @@ namespace Infragistics.Win
     {
         public TextTrimming TextTrimming { get; set; }
         public System.Windows.Forms.Cursor Cursor { get; set; }
+        /// <summary>How the back colour's alpha is used (a Windows Forms control draws its back colour opaque).</summary>
+        public Alpha BackColorAlpha { get; set; }
     }
+
+    public enum Alpha { Default, Opaque, Transparent, UseAlphaLevel }
 
 }
 

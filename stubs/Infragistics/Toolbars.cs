@@ -296,6 +296,7 @@ namespace Infragistics.Win.UltraWinToolbars
         public DefaultableBoolean AlwaysShowMenusExpanded { get; set; }
         public RuntimeCustomizationOptions RuntimeCustomizationOptions { get; set; }
         public bool ShowQuickCustomizeButton { get; set; }
+        public bool ShowShortcutsInToolTips { get; set; }
         public UltraToolbarsManager(IContainer container) : this() { container?.Add(this); }
         public RootToolsCollection Tools { get; }
         public Ribbon Ribbon { get; }

@@ -10,6 +10,7 @@ using System.Windows.Forms;
 namespace Infragistics.Win.UltraWinTree
 {
     public enum NodeStyle { Default, Standard, CheckBox, CheckBoxTriState, OptionButton, Synchronized }
+    public enum NodeDoubleClickAction { Default, None, ToggleExpansion, ToggleCheckbox }
 
     /// <summary>Appearances of a node or of all nodes of a tree.</summary>
     public class Override
@@ -23,6 +24,8 @@ namespace Infragistics.Win.UltraWinTree
         public NodeStyle NodeStyle { get { return style; } set { style = value; Changed?.Invoke(); } }
         /// <summary>Whether the node's text may be edited (Default: as the tree says).</summary>
         public DefaultableBoolean LabelEdit { get; set; }
+        /// <summary>What a double click on a node does (the tree view toggles expansion itself).</summary>
+        public NodeDoubleClickAction NodeDoubleClickAction { get; set; }
         internal object NodeImage { get { return node.Image; } }
         internal object SelectedImage { get { return selected.Image; } }
     }
@@ -179,7 +182,7 @@ namespace Infragistics.Win.UltraWinTree
         /// <summary>The tree's elements for hit tests: a node's expansion indicator or its client area.</summary>
         public Infragistics.Win.UIElement UIElement { get { return new TreeUIElement(this); } }
         private TreeNodesCollection nodes;
-        private readonly Override treeOverride = new Override();
+        private Override treeOverride = new Override();
         private readonly SelectedNodesCollection selected = new SelectedNodesCollection();
         private readonly ImageList images = new ImageList();
         private readonly Dictionary<Image, string> imageKeys = new Dictionary<Image, string>();
@@ -203,12 +206,21 @@ namespace Infragistics.Win.UltraWinTree
         public void BeginInit() { }
         public void EndInit() { RequestImages(); }
         public new TreeNodesCollection Nodes { get { return nodes ?? (nodes = new TreeNodesCollection(base.Nodes)); } }
-        public Override Override { get { return treeOverride; } }
+        public Override Override { get { return treeOverride; } set { treeOverride = value ?? new Override(); treeOverride.Changed = RequestImages; RequestImages(); } }
         public UltraTreeNode ActiveNode { get { return SelectedNode as UltraTreeNode; } set { SelectedNode = value; } }
         public SelectedNodesCollection SelectedNodes { get { selected.Set(SelectedNode as UltraTreeNode); return selected; } }
         public new event AfterNodeChangedEventHandler AfterCheck;
         public new event AfterNodeChangedEventHandler AfterExpand;
         public new event AfterNodeChangedEventHandler AfterCollapse;
+        public new event AfterNodeChangedEventHandler AfterLabelEdit;
+        /// <summary>A finished edit gives the node its new text, then AfterLabelEdit is raised for the node.</summary>
+        protected override void OnAfterLabelEdit(NodeLabelEditEventArgs e)
+        {
+            base.OnAfterLabelEdit(e);
+            if (e.CancelEdit || e.Label == null) return;
+            e.Node.Text = e.Label;
+            AfterLabelEdit?.Invoke(this, new NodeEventArgs(e.Node as UltraTreeNode));
+        }
         public new event AfterNodeSelectEventHandler AfterSelect;
         public new event BeforeNodeSelectEventHandler BeforeSelect;
 
