@@ -213,7 +213,7 @@ namespace Brivelin.CyDocMan
 			}
 
 			// Add new story or swithing story
-			if (EventArgsL.Description == BaseObjectEventDescription.EO_Add)
+			if (EventArgsL.Description == BaseObjectEventDescription.ObjectDocInserted)
 			{
 				// Refresh nodes for a new building, story or foil.
 				if (EventArgsL.Sender is BBuilding || EventArgsL.Sender is BStory || EventArgsL.Sender.GetType().IsSubclassOf(typeof(BFoil)))
@@ -260,7 +260,7 @@ namespace Brivelin.CyDocMan
 				}
 			}
 			// Modify/changes type one document/story/building object.
-			else if (EventArgsL.Description == BaseObjectEventDescription.EO_Modified)
+			else if (EventArgsL.Description == BaseObjectEventDescription.ObjectChanged)
 			{
 				// Change view case.
 				if (EventArgsL.Sender is BView)
@@ -362,7 +362,7 @@ namespace Brivelin.CyDocMan
 				}
 			}
 			// Delete an object.
-			else if (EventArgsL.Description == BaseObjectEventDescription.EO_Delete)
+			else if (EventArgsL.Description == BaseObjectEventDescription.ObjectDeleted)
 			{
 				// Deleting building.
 				if (EventArgsL.Sender is BBuilding)
@@ -426,7 +426,7 @@ namespace Brivelin.CyDocMan
 				}
 			}
 			// Undo change.
-			else if (EventArgsL.Description == BaseObjectEventDescription.EO_UndoAdd)
+			else if (EventArgsL.Description == BaseObjectEventDescription.ObjectUndoInserted)
 			{
 				// Undoing add a building.
 				if (EventArgsL.Sender is BBuilding)

@@ -50,7 +50,9 @@ namespace Brivelin.CyCore
 		ObjectFinalizedUpdate,
 		ObjectFinalizedTransform,
 		ObjectFinalizedResize,
-		ClearReferences
+		ClearReferences,
+		// Named by 002's document viewer (a building, story or foil made current); nothing of this version raises it.
+		EO_Select
 	}
 
 }
