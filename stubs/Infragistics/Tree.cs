@@ -206,6 +206,8 @@ namespace Infragistics.Win.UltraWinTree
         public void BeginInit() { }
         public void EndInit() { RequestImages(); }
         public new TreeNodesCollection Nodes { get { return nodes ?? (nodes = new TreeNodesCollection(base.Nodes)); } }
+        /// <summary>Ends an update; the tree is redrawn at once when asked.</summary>
+        public void EndUpdate(bool immediateRefresh) { EndUpdate(); if (immediateRefresh) Refresh(); }
         public Override Override { get { return treeOverride; } set { treeOverride = value ?? new Override(); treeOverride.Changed = RequestImages; RequestImages(); } }
         public UltraTreeNode ActiveNode { get { return SelectedNode as UltraTreeNode; } set { SelectedNode = value; } }
         public SelectedNodesCollection SelectedNodes { get { selected.Set(SelectedNode as UltraTreeNode); return selected; } }
