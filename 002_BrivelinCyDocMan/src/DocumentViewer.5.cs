@@ -16,6 +16,7 @@ using Brivelin.CyAEC.Model;
 using Brivelin.PrilaZo;
 
 using Application = Brivelin.CyCore.Application;
+using Settings = Brivelin.CyCore.Settings;
 
 namespace Brivelin.CyDocMan
 {
