@@ -121,7 +121,7 @@ namespace Brivelin.CyDocMan
 				}
 
 				// Activates the new view and the document node associated :
-				UltraTreeNode node = FindTreeNode( view.Document );
+				UltraTreeNode node = FindDocument( view.Document );
 				Application.ActivateView( view );
 
 				// Selects the active foil of the new active document in the new environment :
@@ -150,7 +150,7 @@ namespace Brivelin.CyDocMan
                 }
 
                 // Highlights the active document node :
-                UltraTreeNode node = FindTreeNode( building.Document );
+                UltraTreeNode node = FindDocument( building.Document );
                 DocumentViewer.SelectCassette( null, node );
 
                 return;
@@ -172,7 +172,7 @@ namespace Brivelin.CyDocMan
                 }
 
                 // Highlights the active document node :
-                UltraTreeNode node = FindTreeNode( story.Document );
+                UltraTreeNode node = FindDocument( story.Document );
                 DocumentViewer.SelectCassette( null, node );
 
                 return;
@@ -203,7 +203,7 @@ namespace Brivelin.CyDocMan
                 }
 
                 // Highlights the active document node :
-                UltraTreeNode node = FindTreeNode( foil.Document );
+                UltraTreeNode node = FindDocument( foil.Document );
                 DocumentViewer.SelectCassette( null, node );
 
                 return;
@@ -226,7 +226,7 @@ namespace Brivelin.CyDocMan
                 building.CurrentApartment = apartment;
 
                 // Highlights the active document node :
-                UltraTreeNode node = FindTreeNode( apartment.Document );
+                UltraTreeNode node = FindDocument( apartment.Document );
                 DocumentViewer.SelectCassette( null, node );
             }
             return;

@@ -27,6 +27,7 @@ namespace Infragistics.Win.UltraWinTree
         /// <summary>What a double click on a node does (the tree view toggles expansion itself).</summary>
         public NodeDoubleClickAction NodeDoubleClickAction { get; set; }
         internal object NodeImage { get { return node.Image; } }
+        internal Appearance NodeAppearanceOrNull { get { return node; } }
         internal object SelectedImage { get { return selected.Image; } }
     }
 
@@ -288,8 +289,18 @@ namespace Infragistics.Win.UltraWinTree
                 var sel = (o?.SelectedImage ?? treeOverride.SelectedImage) as Image ?? img;
                 t.ImageKey = KeyOf(img);
                 t.SelectedImageKey = KeyOf(sel);
+                if (o != null) ApplyText(t, o.NodeAppearanceOrNull);
                 Walk(t.Nodes, ref anyCheck);
             }
+        }
+
+        /// <summary>A node's own appearance: its fore colour and bold font.</summary>
+        private void ApplyText(TreeNode t, Appearance a)
+        {
+            if (a == null) return;
+            if (!a.ForeColor.IsEmpty && t.ForeColor != a.ForeColor) t.ForeColor = a.ForeColor;
+            FontStyle style = a.FontData.Bold == DefaultableBoolean.True ? FontStyle.Bold : FontStyle.Regular;
+            if ((t.NodeFont ?? Font).Style != style) t.NodeFont = new Font(Font, style);
         }
 
         private string KeyOf(Image img)

@@ -1,0 +1,29 @@
+using Infragistics.Win;
+using Infragistics.Win.UltraWinTree;
+using Brivelin.CyCore;
+
+namespace Brivelin.CyDocMan
+{
+	/// <summary>
+	/// Helpers the viewer's parts call that no file holds.
+	/// </summary>
+	public partial class DocumentViewer
+	{
+		/// <summary>
+		/// The current one of its siblings (building, story, foil) is shown in bold.
+		/// </summary>
+		private static void ChangeFont(UltraTreeNode node, bool current)
+		{
+			node.Override.NodeAppearance.FontData.Bold = current ? DefaultableBoolean.True : DefaultableBoolean.False;
+		}
+
+		/// <summary>
+		/// A building, story or foil of the document was added or changed: its nodes are built
+		/// again (AddDocument clears and fills them).
+		/// </summary>
+		private void UpdateDocumentNode(Document doc)
+		{
+			AddDocument(doc);
+		}
+	}
+}
