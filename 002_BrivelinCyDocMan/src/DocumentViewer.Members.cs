@@ -18,6 +18,15 @@ namespace Brivelin.CyDocMan
 		}
 
 		/// <summary>
+		/// The highlight of a document, building, story or foil node: the current one is shown as
+		/// the current sibling is (UnsetAllNodes clears it from the whole tree).
+		/// </summary>
+		private void SetTypedDocOrBldgNodeState(UltraTreeNode node, bool current)
+		{
+			ChangeFont(node, current);
+		}
+
+		/// <summary>
 		/// A building, story or foil of the document was added or changed: its nodes are built
 		/// again (AddDocument clears and fills them).
 		/// </summary>

@@ -25,6 +25,11 @@ namespace Brivelin.CyDocMan
 		// the user's (l); when set, AddDocument leaves the document's nodes empty (m).
 		private bool l;
 		private bool m;
+		// Raised while the foil checks are rebuilt from the active view, so the check handlers
+		// fired by the rebuild leave it alone (m_loopGuard); when set, the rebuild is left out
+		// (m_omitUpdate, set by no file of this version).
+		private bool m_loopGuard;
+		private bool m_omitUpdate;
 		// The new-view tools' setting (2D and 3D merged, OnLayoutChanged); building and layer nodes
 		// show while it is visible.
 		private Brivelin.CyCore.Settings.eToolBarSetting n = Brivelin.CyCore.Settings.eToolBarSetting.visible;
