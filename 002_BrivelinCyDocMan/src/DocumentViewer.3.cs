@@ -422,7 +422,7 @@ namespace Brivelin.CyDocMan
 				}
 
 				// Updates the tree
-				this.updateTreeByNode( document );
+				this.UpdateDocumentNode( document );
 			}
 			return;
 		}
@@ -547,7 +547,7 @@ namespace Brivelin.CyDocMan
 					view.ViewMap.ActiveFoil = building.CurrentStory.CurrentFoil;
 				}
 
-				this.updateTreeByNode( building.Document );
+				this.UpdateDocumentNode( building.Document );
 
 				// Enables all disabled views (MAC-3814):
 				if ( viewMansEnabled == true )
@@ -584,7 +584,7 @@ namespace Brivelin.CyDocMan
                 // becomes the current apartment.
                 building.CurrentApartment = building.Apartments[building.Apartments.Count - 1];
 
-                this.updateTreeByNode( building.Document );
+                this.UpdateDocumentNode( building.Document );
 
 				return;
 			}
@@ -630,7 +630,7 @@ namespace Brivelin.CyDocMan
 				}
 
 				// Updates the tree
-				this.updateTreeByNode( story.Document );
+				this.UpdateDocumentNode( story.Document );
 			}
 		}
 
@@ -701,7 +701,7 @@ namespace Brivelin.CyDocMan
 
 				// Elimine le building de l'environment
                 environment.RemoveBuilding( building, Document.UndoMode.CreateItem );
-				updateTreeByNode( environment.Document );
+				UpdateDocumentNode( environment.Document );
 			}
 			else if ( p_node.Tag is BStory )
 			{
@@ -723,7 +723,7 @@ namespace Brivelin.CyDocMan
 				// Elimine l'etage du building
 				building.RemoveStory( story, false );
 				building.Document.Remove( story );
-				updateTreeByNode( building.Document );
+				UpdateDocumentNode( building.Document );
 
                 BEnvironment environment = building.Parent as BEnvironment;
                 if ( environment != null )
@@ -788,7 +788,7 @@ namespace Brivelin.CyDocMan
 
                 // Update the tree
                 p_node.Parent.Nodes.Remove(p_node);
-                updateTreeByNode( building.Document );
+                UpdateDocumentNode( building.Document );
             }
             else if ( ( p_node.Tag as BFoil ) != null || ( p_node.Tag as BFoilAEC ) != null )
             {
@@ -816,7 +816,7 @@ namespace Brivelin.CyDocMan
 					// Suppress the foil from the document :
 					story.RemoveFoil( foil, false, Document.UndoMode.CreateItem );
 					story.Document.Remove( foil );
-					updateTreeByNode( story.Document );
+					UpdateDocumentNode( story.Document );
 				}
             }
         }
