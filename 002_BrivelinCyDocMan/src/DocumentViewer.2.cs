@@ -292,7 +292,7 @@ namespace Brivelin.CyDocMan
                         BStory siblingStory = siblingNode.Tag as BStory;
                         if (siblingStory == null)
                             return;
-                        if (siblingStory == GetActiveStory())
+                        if (siblingStory == SelectActiveStory())
                             if (siblingNode.CheckedState == CheckState.Unchecked)
                             {
                                 singleStory = true;
@@ -342,7 +342,7 @@ namespace Brivelin.CyDocMan
                 }
 
                 // if this visible story was current
-                if (story == GetActiveStory())
+                if (story == SelectActiveStory())
                 {
                     // set foil
                     foreach (UltraTreeNode brotherNode in node.Parent.Nodes)

@@ -264,7 +264,7 @@ namespace Brivelin.CyDocMan
 				}
 			}
 			bool oneIsChecked = false;
-			BBuilding curBldg = GetCurrentBuilding(env);
+			BBuilding curBldg = SelectActiveBuilding(env);
 			// Update the building nodes.
 			foreach (UltraTreeNode bldgNode in docNode.Nodes) {
 				BBuilding bldg = bldgNode.Tag as BBuilding;
@@ -283,7 +283,7 @@ namespace Brivelin.CyDocMan
 					}
 					// The application-wide current story has priority. The building's own current
 					// story is used only for the current building, and only when there is none.
-					BStory curStry = GetCurrentStory();
+					BStory curStry = SelectActiveStory();
 					if ((bldgIsCurBldg) && (curStry == null)) {
 						curStry = bldg.CurrentStory;
 					}
@@ -370,7 +370,7 @@ namespace Brivelin.CyDocMan
 						foreach (UltraTreeNode stryNode in bldgNode.Nodes) {
 							if ((stryNode.Tag as BStory) != null) {
 								if (bldgIsCurBldg) {
-									if ((stryNode.Tag as BStory) == GetCurrentStory()) {
+									if ((stryNode.Tag as BStory) == SelectActiveStory()) {
 										SetTypedDocOrBldgNodeState(stryNode, true);
 										NullTippedNode(stryNode);
 										break;
@@ -476,7 +476,7 @@ namespace Brivelin.CyDocMan
 				}
 			}    // foreach node
 			bool oneIsChecked = false;
-			BBuilding curBldg = GetCurrentBuilding(env);
+			BBuilding curBldg = SelectActiveBuilding(env);
 			// Check or uncheck the buildings.
 			foreach (UltraTreeNode bldgNode in docNode.Nodes) {
 				BBuilding bldg = bldgNode.Tag as BBuilding;
@@ -491,7 +491,7 @@ namespace Brivelin.CyDocMan
 					}
 				} else {
 					// Uncheck or check the buildings.
-					BStory curStry = GetCurrentStory();
+					BStory curStry = SelectActiveStory();
 					bool oneBldgIsChecked = false;
 					bool isChecked = (bldgNode.CheckedState == CheckState.Checked);
 					bool bldgIsCurBldg = (bldg == curBldg);
