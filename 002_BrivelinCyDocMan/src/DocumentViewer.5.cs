@@ -127,7 +127,7 @@ namespace Brivelin.CyDocMan
 
             UltraTreeNode dwgNode = groupNode.Nodes.Add(s, group.Name);
 
-            this.AddBaseObject(dwgNode, true, (Image)ResourceHelper.LoadBitmap("GroupObjectPlus.png"), group, DefaultableBoolean.True);
+            AddBaseObject(dwgNode, true, (Image)ResourceHelper.LoadBitmap("GroupObjectPlus.png"), group, DefaultableBoolean.True);
             // Layer nodes are still built when the toolbar setting is off, only hidden, so turning
             // it on needs no rebuild.
             if (this.n != Settings.eToolBarSetting.visible)
@@ -171,7 +171,7 @@ namespace Brivelin.CyDocMan
             else
                 storyNode = envNode.Nodes.Add(s, story.Props.ObjectName);
 
-            this.AddBaseObject(storyNode, true, (Image)ResourceHelper.LoadBitmap("StoryPlus.png"), story, DefaultableBoolean.True);
+            AddBaseObject(storyNode, true, (Image)ResourceHelper.LoadBitmap("StoryPlus.png"), story, DefaultableBoolean.True);
 
             // Null entries in the foil list are skipped rather than producing empty nodes.
             foreach (BFoil foil in story.Foils.BaseObjectList)
@@ -200,7 +200,7 @@ namespace Brivelin.CyDocMan
             else
                 roomNode = envNode.Nodes.Add(s, room.Props.ObjectName);
 
-            this.AddBaseObject(roomNode, true, (Image)ResourceHelper.LoadBitmap("RoomPlus.png"), room, DefaultableBoolean.True);
+            AddBaseObject(roomNode, true, (Image)ResourceHelper.LoadBitmap("RoomPlus.png"), room, DefaultableBoolean.True);
         }
 
         /// <summary>
@@ -229,7 +229,7 @@ namespace Brivelin.CyDocMan
             else
                 envNode = ftNode.Nodes.Add(s, building.Props.ObjectName);
 
-            this.AddBaseObject(envNode, true, (Image)ResourceHelper.LoadBitmap("BuildingPlus.png"), building, DefaultableBoolean.True);
+            AddBaseObject(envNode, true, (Image)ResourceHelper.LoadBitmap("BuildingPlus.png"), building, DefaultableBoolean.True);
             if (n != Settings.eToolBarSetting.visible)
                 envNode.Visible = false;
             else envNode.Visible = true;
@@ -300,7 +300,7 @@ namespace Brivelin.CyDocMan
             // finished subtree.
             SelectActiveBObject(null, dwgRootNode);
 
-            this.FillDocumentFoils(doc, dwgRootNode);
+            FillDocumentFoils(doc, dwgRootNode);
 
             SelectActiveFoil(null, dwgRootNode);
 
