@@ -137,6 +137,8 @@ namespace Infragistics.Win.UltraWinTree
         public int Add(UltraTreeNode node) { inner.Add(node); return inner.Count - 1; }
         public void AddRange(UltraTreeNode[] nodes) { inner.AddRange(nodes); }
         public void Insert(int index, UltraTreeNode node) { inner.Insert(index, node); }
+        public UltraTreeNode Insert(int index, string key, string text) { var n = new UltraTreeNode(key, text); inner.Insert(index, n); return n; }
+        public int IndexOf(string key) { for (int i = 0; i < inner.Count; i++) if (((UltraTreeNode)inner[i]).Key == key) return i; return -1; }
         public void Remove(UltraTreeNode node) { inner.Remove(node); }
         public void RemoveAt(int index) { inner.RemoveAt(index); }
         public void Clear() { inner.Clear(); }
