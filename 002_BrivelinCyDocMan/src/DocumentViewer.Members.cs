@@ -27,6 +27,14 @@ namespace Brivelin.CyDocMan
 		}
 
 		/// <summary>
+		/// Whether the view shows the building, story or foil (the view's own answer).
+		/// </summary>
+		private static bool IsVisible(ViewMan viewMan, BaseObject baseObject)
+		{
+			return viewMan.IsObjectVisible(baseObject);
+		}
+
+		/// <summary>
 		/// A building, story or foil of the document was added or changed: its nodes are built
 		/// again (AddDocument clears and fills them).
 		/// </summary>
