@@ -27,6 +27,15 @@ namespace Brivelin.CyDocMan
 		}
 
 		/// <summary>
+		/// A story or foil node under a hidden building or story: unchecked, not current.
+		/// </summary>
+		private void NullTippedNode(UltraTreeNode node)
+		{
+			node.CheckedState = System.Windows.Forms.CheckState.Unchecked;
+			SetTypedDocOrBldgNodeState(node, false);
+		}
+
+		/// <summary>
 		/// Whether the view shows the building, story or foil (the view's own answer).
 		/// </summary>
 		private static bool IsVisible(ViewMan viewMan, BaseObject baseObject)
