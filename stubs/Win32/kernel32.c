@@ -1,14 +1,15 @@
 /*
  * Stand-in for the Windows library kernel32.dll under Mono (not the Windows library): Mono reaches
  * it through the <dllmap> in Brivelin.PrilaZo.dll.config, where 022's Kernel32Api declares the
- * calls. It holds only the named-pipe calls of 022's ManagedPipe (the main program's listener for
+ * calls. It holds the named-pipe calls of 022's ManagedPipe (the main program's listener for
  * files another program hands over, 025's preview its sender). A Windows named pipe becomes a FIFO
  * in the file system (the pipe name as a path, relative to the folder the programs start in).
  * ManagedPipe wraps the handles in FileStreams, and Mono's FileStream takes only handles its own
  * file layer made, so the FIFO is opened through Mono's File.Open (the embedding API), and the
  * stream leaves its handle to ManagedPipe, which alone closes it. The server
  * end is opened for reading and writing, so it opens at once and reads wait for the next client's
- * line, as ConnectNamedPipe waits for the next client. Calls not here fail as before
+ * line, as ConnectNamedPipe waits for the next client. RtlMoveMemory copies memory. Calls not
+ * here fail as before
  * (EntryPointNotFoundException).
  */
 #define _GNU_SOURCE
@@ -116,4 +117,11 @@ intptr_t CreateFile(const char *name, uint32_t access, uint32_t share, void *sec
 intptr_t CreateFileA(const char *n, uint32_t a, uint32_t b, void *c, uint32_t d, uint32_t e, void *f)
 {
 	return CreateFile(n, a, b, c, d, e, f);
+}
+
+/* RtlMoveMemory: copies a block (022's ImageListUtils copies bitmap bits with it). */
+void RtlMoveMemory(void *dest, const void *src, int size)
+{
+	if (dest != NULL && src != NULL && size > 0)
+		memmove(dest, src, (size_t)size);
 }
