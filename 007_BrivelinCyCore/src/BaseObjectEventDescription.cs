@@ -179,6 +179,8 @@ namespace Brivelin.CyCore
 		ConstructSolidGeometry,
 		BaseObjectChanged,
 		RebuildTree,
+		// Named by 002's document viewer (a building, story or foil made current); nothing of this version raises it.
+		EO_Select,
 		Changed = ObjectChanged,
 		Deleted = ObjectDeleted,
 		Dropped = ObjectMaterialDropped,

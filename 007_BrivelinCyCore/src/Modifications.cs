@@ -85,8 +85,22 @@ namespace Brivelin.CyCore
       TRANSLATED = Move,
       mMove = Move,
       mRotate = Rotate,
-      positionalTransformations = Move|Rotate
+      positionalTransformations = Move|Rotate,
 
+      // Named by the main program's modification buttons of another version (008 MDIParent.3.cs);
+      // no object of this version allows them (every bit above is taken): they are no bit.
+      None = Undefined,
+      Combine = Undefined,
+      ArteryHeartCouplingOut = Undefined,
+      Geometry = Undefined,
+      SelectionSimple = Undefined,
+      SelectionGroup = Undefined,
+      Combined = Undefined,
+      MarkerA = Undefined,
+      MarkerV = Undefined,
+      All = Undefined,
+      ID = Undefined,
+      RelAll = Undefined
    }
  
 }

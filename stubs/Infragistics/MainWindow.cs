@@ -18,6 +18,7 @@ namespace Infragistics.Win
         public System.Windows.Forms.Cursor Cursor { get; set; }
     }
 
+
 }
 
 namespace Infragistics.Win.UltraWinToolbars

@@ -10,6 +10,7 @@ using System.Windows.Forms;
 namespace Infragistics.Win.UltraWinTree
 {
     public enum NodeStyle { Default, Standard, CheckBox, CheckBoxTriState, OptionButton, Synchronized }
+    public enum NodeDoubleClickAction { Default, None, ToggleExpansion, ToggleCheckbox }
 
     /// <summary>Appearances of a node or of all nodes of a tree.</summary>
     public class Override
@@ -23,7 +24,10 @@ namespace Infragistics.Win.UltraWinTree
         public NodeStyle NodeStyle { get { return style; } set { style = value; Changed?.Invoke(); } }
         /// <summary>Whether the node's text may be edited (Default: as the tree says).</summary>
         public DefaultableBoolean LabelEdit { get; set; }
+        /// <summary>What a double click on a node does (the tree view toggles expansion itself).</summary>
+        public NodeDoubleClickAction NodeDoubleClickAction { get; set; }
         internal object NodeImage { get { return node.Image; } }
+        internal Appearance NodeAppearanceOrNull { get { return node; } }
         internal object SelectedImage { get { return selected.Image; } }
     }
 
@@ -79,6 +83,44 @@ namespace Infragistics.Win.UltraWinTree
             }
         }
         internal Override OverrideOrNull { get { return nodeOverride; } }
+        /// <summary>Images shown left of the text; the first one is the node's image where its own appearance has none.</summary>
+        public NodeImagesCollection LeftImages { get { return leftImages ?? (leftImages = new NodeImagesCollection(() => Control?.RequestImages())); } }
+        internal NodeImagesCollection LeftImagesOrNull { get { return leftImages; } }
+        private NodeImagesCollection leftImages;
+        private TreeNodeCollection hiddenFrom;
+        private int hiddenIndex;
+        /// <summary>A hidden node leaves its collection and comes back at its place when shown again.</summary>
+        public bool Visible
+        {
+            get { return hiddenFrom == null; }
+            set
+            {
+                if (value == Visible) return;
+                if (!value)
+                {
+                    TreeNodeCollection owner = base.Parent != null ? base.Parent.Nodes : TreeView?.Nodes;
+                    if (owner == null) return;
+                    hiddenIndex = Index;
+                    Remove();
+                    hiddenFrom = owner;
+                }
+                else
+                {
+                    hiddenFrom.Insert(Math.Min(hiddenIndex, hiddenFrom.Count), this);
+                    hiddenFrom = null;
+                }
+            }
+        }
+    }
+
+    /// <summary>The left images of a tree node.</summary>
+    public class NodeImagesCollection
+    {
+        private readonly List<object> images = new List<object>();
+        private readonly Action changed;
+        internal NodeImagesCollection(Action changed) { this.changed = changed; }
+        public int Add(object image) { images.Add(image); changed?.Invoke(); return images.Count - 1; }
+        internal object First { get { return images.Count > 0 ? images[0] : null; } }
     }
 
     /// <summary>The child nodes of a tree or a node, as UltraTreeNode.</summary>
@@ -95,6 +137,8 @@ namespace Infragistics.Win.UltraWinTree
         public int Add(UltraTreeNode node) { inner.Add(node); return inner.Count - 1; }
         public void AddRange(UltraTreeNode[] nodes) { inner.AddRange(nodes); }
         public void Insert(int index, UltraTreeNode node) { inner.Insert(index, node); }
+        public UltraTreeNode Insert(int index, string key, string text) { var n = new UltraTreeNode(key, text); inner.Insert(index, n); return n; }
+        public int IndexOf(string key) { for (int i = 0; i < inner.Count; i++) if (((UltraTreeNode)inner[i]).Key == key) return i; return -1; }
         public void Remove(UltraTreeNode node) { inner.Remove(node); }
         public void RemoveAt(int index) { inner.RemoveAt(index); }
         public void Clear() { inner.Clear(); }
@@ -141,7 +185,7 @@ namespace Infragistics.Win.UltraWinTree
         /// <summary>The tree's elements for hit tests: a node's expansion indicator or its client area.</summary>
         public Infragistics.Win.UIElement UIElement { get { return new TreeUIElement(this); } }
         private TreeNodesCollection nodes;
-        private readonly Override treeOverride = new Override();
+        private Override treeOverride = new Override();
         private readonly SelectedNodesCollection selected = new SelectedNodesCollection();
         private readonly ImageList images = new ImageList();
         private readonly Dictionary<Image, string> imageKeys = new Dictionary<Image, string>();
@@ -165,12 +209,23 @@ namespace Infragistics.Win.UltraWinTree
         public void BeginInit() { }
         public void EndInit() { RequestImages(); }
         public new TreeNodesCollection Nodes { get { return nodes ?? (nodes = new TreeNodesCollection(base.Nodes)); } }
-        public Override Override { get { return treeOverride; } }
+        /// <summary>Ends an update; the tree is redrawn at once when asked.</summary>
+        public void EndUpdate(bool immediateRefresh) { EndUpdate(); if (immediateRefresh) Refresh(); }
+        public Override Override { get { return treeOverride; } set { treeOverride = value ?? new Override(); treeOverride.Changed = RequestImages; RequestImages(); } }
         public UltraTreeNode ActiveNode { get { return SelectedNode as UltraTreeNode; } set { SelectedNode = value; } }
         public SelectedNodesCollection SelectedNodes { get { selected.Set(SelectedNode as UltraTreeNode); return selected; } }
         public new event AfterNodeChangedEventHandler AfterCheck;
         public new event AfterNodeChangedEventHandler AfterExpand;
         public new event AfterNodeChangedEventHandler AfterCollapse;
+        public new event AfterNodeChangedEventHandler AfterLabelEdit;
+        /// <summary>A finished edit gives the node its new text, then AfterLabelEdit is raised for the node.</summary>
+        protected override void OnAfterLabelEdit(NodeLabelEditEventArgs e)
+        {
+            base.OnAfterLabelEdit(e);
+            if (e.CancelEdit || e.Label == null) return;
+            e.Node.Text = e.Label;
+            AfterLabelEdit?.Invoke(this, new NodeEventArgs(e.Node as UltraTreeNode));
+        }
         public new event AfterNodeSelectEventHandler AfterSelect;
         public new event BeforeNodeSelectEventHandler BeforeSelect;
 
@@ -232,12 +287,22 @@ namespace Infragistics.Win.UltraWinTree
                 var u = t as UltraTreeNode;
                 var o = u?.OverrideOrNull;
                 if (o != null && o.NodeStyle == NodeStyle.CheckBox) anyCheck = true;
-                var img = (o?.NodeImage ?? treeOverride.NodeImage) as Image;
+                var img = (o?.NodeImage ?? u?.LeftImagesOrNull?.First ?? treeOverride.NodeImage) as Image;
                 var sel = (o?.SelectedImage ?? treeOverride.SelectedImage) as Image ?? img;
                 t.ImageKey = KeyOf(img);
                 t.SelectedImageKey = KeyOf(sel);
+                if (o != null) ApplyText(t, o.NodeAppearanceOrNull);
                 Walk(t.Nodes, ref anyCheck);
             }
+        }
+
+        /// <summary>A node's own appearance: its fore colour and bold font.</summary>
+        private void ApplyText(TreeNode t, Appearance a)
+        {
+            if (a == null) return;
+            if (!a.ForeColor.IsEmpty && t.ForeColor != a.ForeColor) t.ForeColor = a.ForeColor;
+            FontStyle style = a.FontData.Bold == DefaultableBoolean.True ? FontStyle.Bold : FontStyle.Regular;
+            if ((t.NodeFont ?? Font).Style != style) t.NodeFont = new Font(Font, style);
         }
 
         private string KeyOf(Image img)

@@ -25,6 +25,10 @@ namespace Brivelin.CyCore.PlugIn
 		Optimize	= 80,
 		Project		= 90,
 		New			= 100,
-		Extras		= 110
+		Extras		= 110,
+		// Named by the main program's plug-in menu entries of another version (008 MDIParent.3.cs).
+		PlugInAnalysisMenu	= 120,
+		PlugInIntervalMenu	= 130,
+		PlugInWizardMenu	= 140
 	}
 }
