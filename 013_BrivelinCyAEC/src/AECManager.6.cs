@@ -50,7 +50,7 @@ namespace Brivelin.CyAEC
                             // always the route into the result.
                             if (floorZi >= (r.GetLevelZ() + r.RoofCladdingBottom.Min.z))
                             {
-                                addObject(intersectedObj, f);
+                                AddUniqueItemsToList(intersectedObj, f);
                             }
                         }
                     }
@@ -68,7 +68,7 @@ namespace Brivelin.CyAEC
                                 // wall's intersected top-view edges lies inside the floor contour.
                                 if (f.Contour.IsAnyPointInside(w.TopViewEdgesIntersected))
                                 {
-                                    addObject(intersectedObj, f);
+                                    AddUniqueItemsToList(intersectedObj, f);
                                 }
                             }
                         }
@@ -86,7 +86,7 @@ namespace Brivelin.CyAEC
                             {
                                 if (f.Contour.IsAnyPointInside(rasten.TopViewEdgesIntersected))
                                 {
-                                    addObject(intersectedObj, f);
+                                    AddUniqueItemsToList(intersectedObj, f);
                                 }
                             }
                         }
@@ -110,7 +110,7 @@ namespace Brivelin.CyAEC
                             scht2d.Transform(scht.Transformation.Matrix);
                             if ((f.Contour.IsAnyPointInside(scht2d)))
                             {
-                                addObject(intersectedObj, f);
+                                AddUniqueItemsToList(intersectedObj, f);
                             }
                         }
                     }
@@ -130,7 +130,7 @@ namespace Brivelin.CyAEC
                             supp2dBB.Transform(support.Transformation.Matrix);
                             if ((f.Contour.IsAnyPointInside(supp2dBB)))
                             {
-                                addObject(intersectedObj, f);
+                                AddUniqueItemsToList(intersectedObj, f);
                             }
                         }
                     }
@@ -203,7 +203,7 @@ namespace Brivelin.CyAEC
                     SolidCollList roofSolids = new SolidCollList();
                     foreach (BaseRoof r in intersectingRoof)
                     {
-                        int i = roofSolids.Add(AECManager.GetSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
+                        int i = roofSolids.Add(AECManager.GetRoofSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
                     }
                     analyzeSolids.AddRange(roofSolids);
                 }
@@ -239,7 +239,7 @@ namespace Brivelin.CyAEC
             if (obj == null)
                 return;
             // Each entry point does nothing unless the switch tested here is on.
-            if (!o)
+            if (!clipping)
                 return;
             // The storey is taken from the floor's foil. Supports and upstand bearers are searched
             // in that storey only, while chimneys are gathered from the whole document.
@@ -262,7 +262,7 @@ namespace Brivelin.CyAEC
         {
             if (obj == null)
                 return;
-            if (!o)
+            if (!clipping)
                 return;
             BStory st = GetStoryFromFoil(obj.Document, obj.Foil);
             BaseObjectCollList toClipObject = new BaseObjectCollList();
@@ -290,7 +290,7 @@ namespace Brivelin.CyAEC
         {
             if (obj == null)
                 return;
-            if (!o)
+            if (!clipping)
                 return;
             BStory st = GetStoryFromFoil(obj.Document, obj.Foil);
             // A stair with an aperture only triggers a ceiling update of its storey. No clipping
@@ -302,7 +302,7 @@ namespace Brivelin.CyAEC
         {
             if (obj == null)
                 return;
-            if (!o)
+            if (!clipping)
                 return;
             if (foil == null)
                 return;
@@ -375,12 +375,12 @@ namespace Brivelin.CyAEC
                             // roof cladding.
                             if ((storey.Level + s.Height) >= (r.GetLevelZ() + r.RoofCladdingBottom.Min.z))
                             {
-                                Solid sRoof = AECManager.GetSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
+                                Solid sRoof = AECManager.GetRoofSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
                                 // A clone of the roof solid is intersected, so the solid returned
                                 // by GetSolid is not altered by the test.
                                 if (!(s.HullSolid.Intersectioned((Solid)sRoof.Clone())).IsEmpty)
                                 {
-                                    addObject(sachen, s);
+                                    AddUniqueItemsToList(sachen, s);
                                 }
                             }
                         }
@@ -403,7 +403,7 @@ namespace Brivelin.CyAEC
                                 supp2dBB.Transform(s.Transformation.Matrix);
                                 if ((c.Contour.IsAnyPointInside(supp2dBB)))
                                 {
-                                    addObject(sachen, s);
+                                    AddUniqueItemsToList(sachen, s);
                                 }
                             }
                         }
@@ -429,7 +429,7 @@ namespace Brivelin.CyAEC
             {
                 foreach (BaseRoof r in intersectingRoof)
                 {
-                    int i = toClipRoof.Add(AECManager.GetSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
+                    int i = toClipRoof.Add(AECManager.GetRoofSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
                 }
             }
             if (intersectingCeilings != null)
@@ -458,7 +458,7 @@ namespace Brivelin.CyAEC
         {
             if (obj == null)
                 return;
-            if (!o)
+            if (!clipping)
                 return;
             BStory st = GetStoryFromFoil(obj.Document, obj.Foil);
             BaseObjectCollList toClipSup = new BaseObjectCollList();
@@ -487,7 +487,7 @@ namespace Brivelin.CyAEC
         {
             if (obj == null)
                 return;
-            if (!o)
+            if (!clipping)
                 return;
             // This overload returns early when the foil is null or has no storey. The following
             // call still runs in that case.

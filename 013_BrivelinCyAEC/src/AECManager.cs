@@ -154,8 +154,39 @@ namespace Brivelin.CyAEC
 
         private static BaseObjectCollList deletedObjects = new BaseObjectCollList();
         private static bool clippingWallAndRelativeElementsDebug = false;
+        // set when a removal switched wall and room clipping off, so that its after-handler switches it on again
+        internal static bool v;
 
         internal static BaseObjectCollList collectedObjects = new BaseObjectCollList();
+
+        // category and option names of the AEC tables (stand-in: the names are in no file, so each holds its own name)
+        public const string RoomClassCategory = "RoomClassCategory";
+        public const string SpaceInZoneGroupCategory = "SpaceInZoneGroupCategory";
+        public const string GroupSystemInternalCategory = "GroupSystemInternalCategory";
+        public const string GroupSystemCommonCategory = "GroupSystemCommonCategory";
+        public const string GroupSystemUserCategory = "GroupSystemUserCategory";
+        public const string ExtensionCategory = "ExtensionCategory";
+        public const string InstallationCategory = "InstallationCategory";
+        public const string DomesticCategory = "DomesticCategory";
+        public const string SupplyCategory = "SupplyCategory";
+        public const string DisposalCategory = "DisposalCategory";
+        public const string LoadBearingCategory = "LoadBearingCategory";
+        public const string ClassOption = "ClassOption";
+        public const string NameOption = "NameOption";
+        public const string DescriptionOption = "DescriptionOption";
+        // the layouts' default options (a layer's options carry its index in front, as prefix-indexed
+        // config names do) and the default material keys of the layouts' element types
+        public const string ConfigOption_DefaultPresetFile = "ConfigOption_DefaultPresetFile";
+        public const string ConfigOption_DefaultLayerLoadBearingName = "{0}{1}ConfigOption_DefaultLayerLoadBearingName";
+        public const string ConfigOption_DefaultLayerNameName = "{0}{1}ConfigOption_DefaultLayerNameName";
+        public const string ConfigOption_DefaultLayerWidthName = "{0}{1}ConfigOption_DefaultLayerWidthName";
+        public const string DefaultMaterialDirectory = "DefaultMaterialDirectory";
+        public const string DefaultLayerMaterialDirectory = "DefaultLayerMaterialDirectory";
+        public const string DefaultWallMaterialDirectory = "DefaultWallMaterialDirectory";
+        public const string DefaultCeilingMaterialDirectory = "DefaultCeilingMaterialDirectory";
+        public const string DefaultFloorMaterialTop1Directory = "DefaultFloorMaterialTop1Directory";
+        public const string DefaultFloorMaterialTop2Directory = "DefaultFloorMaterialTop2Directory";
+        public const string DefaultInternalCladdingMaterialDirectory = "DefaultInternalCladdingMaterialDirectory";
 
         public static readonly int wallDrawingPriority = 9;
         public static readonly int ceilingDrawingPriority = 11;

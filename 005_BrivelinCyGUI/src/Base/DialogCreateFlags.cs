@@ -27,6 +27,11 @@ namespace Brivelin.CyGUI.Base
         DisableUseGuidForStorage = 0x8000,
         ShowMessageForGuid = 0x10000,
         Modal              = 0x20000,
-        Snap               = 0x40000
+        Snap               = 0x40000,
+        // names of other versions the 013 files use: same-meaning values, the rest added at the end.
+        CloseOnClose = 0x80000,
+        CloseOnEsc = 0x100000,
+        FinishOnCancel = 0x200000,
+        FinishOnOK = 0x400000
     };
 }

@@ -47,7 +47,7 @@ namespace Brivelin.CyAEC.Elements
 		#region Construction / Destruction 
 
 		public BaseDoor( Document doc, AECElement insertionParent, Transform3D transformation, Vector3 referenceNormal, IList propsList, bool previewObject )
-			: base( doc, null, transformation, referenceNormal )
+			: base(doc, (BaseOpeningElementContour)null, transformation, referenceNormal )
 		{
 
 			#region Create object props
@@ -371,7 +371,7 @@ namespace Brivelin.CyAEC.Elements
 			{
                 // The loaded model is hinged on one side; it is mirrored when the chosen hinge
                 // side differs from the side the contour says the file was built for.
-                if ((!doorProps.LeftHinge && ElementContour.ElementType == BaseOpeningObject.OpeningObjectType.SingleLeaf) || (doorProps.LeftHinge && ElementContour.ElementType == BaseOpeningObject.OpeningObjectType.SingleLeafRightHinge))
+                if ((!doorProps.LeftHinge && ElementContour.ElementType == BaseOpeningObject.OpeningObjectType.SingleLeafLeftHinge) || (doorProps.LeftHinge && ElementContour.ElementType == BaseOpeningObject.OpeningObjectType.SingleLeafRightHinge))
                 {
 					mirrorOpeningSolid = true;
 				}
@@ -694,11 +694,11 @@ namespace Brivelin.CyAEC.Elements
 						tempList.Add( arcPolygon );								
 					}
 
-					V2DLine line2 = new V2DLine( new Line2( 0.5 * width, -0.5 * parentDepth, 0.5 * width, -( 0.5 * parentDepth + 0.5 * width ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
-					tempList.Add( line2 );
+					V2DLine jambLine = new V2DLine( new Line2( 0.5 * width, -0.5 * parentDepth, 0.5 * width, -( 0.5 * parentDepth + 0.5 * width ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
+					tempList.Add( jambLine );
 
-					line2 = new V2DLine( new Line2( -0.5 * width, -0.5 * parentDepth, -0.5 * width, -( 0.5 * parentDepth + 0.5 * width ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
-					tempList.Add( line2 );
+					jambLine = new V2DLine( new Line2( -0.5 * width, -0.5 * parentDepth, -0.5 * width, -( 0.5 * parentDepth + 0.5 * width ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
+					tempList.Add( jambLine );
 
 					if ( doorRepresentationProps.DoubleLineDoor )
 					{
@@ -715,17 +715,17 @@ namespace Brivelin.CyAEC.Elements
 							// simplified form.
 							yValue -= ( 0.5 * width - doorRepresentationProps.LineDistance / Util.Tan( Util.ASin( doorRepresentationProps.LineDistance / ( 0.5 * width ) ) ) );
 						}
-						line2 = new V2DLine( new Line2( 0.5 * width - doorRepresentationProps.LineDistance, -0.5 * parentDepth, 0.5 * width - doorRepresentationProps.LineDistance, -( 0.5 * parentDepth + yValue ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
-						tempList.Add( line2 );
+						jambLine = new V2DLine( new Line2( 0.5 * width - doorRepresentationProps.LineDistance, -0.5 * parentDepth, 0.5 * width - doorRepresentationProps.LineDistance, -( 0.5 * parentDepth + yValue ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
+						tempList.Add( jambLine );
 
-						line2 = new V2DLine( new Line2( -0.5 * width + doorRepresentationProps.LineDistance, -0.5 * parentDepth, -0.5 * width + doorRepresentationProps.LineDistance, -( 0.5 * parentDepth + yValue ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
-						tempList.Add( line2 );
+						jambLine = new V2DLine( new Line2( -0.5 * width + doorRepresentationProps.LineDistance, -0.5 * parentDepth, -0.5 * width + doorRepresentationProps.LineDistance, -( 0.5 * parentDepth + yValue ) ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
+						tempList.Add( jambLine );
 
-						line2 = new V2DLine( new Line2( 0.5 * width, -0.5 * parentDepth, 0.5 * width - doorRepresentationProps.LineDistance, -0.5 * parentDepth ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
-						tempList.Add( line2 );
+						jambLine = new V2DLine( new Line2( 0.5 * width, -0.5 * parentDepth, 0.5 * width - doorRepresentationProps.LineDistance, -0.5 * parentDepth ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
+						tempList.Add( jambLine );
 
-						line2 = new V2DLine( new Line2( -0.5 * width, -0.5 * parentDepth, -0.5 * width + doorRepresentationProps.LineDistance, -0.5 * parentDepth ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
-						tempList.Add( line2 );
+						jambLine = new V2DLine( new Line2( -0.5 * width, -0.5 * parentDepth, -0.5 * width + doorRepresentationProps.LineDistance, -0.5 * parentDepth ), doorRepresentationProps.TopViewLineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Highlightable );
+						tempList.Add( jambLine );
 					}
 
 					return tempList;

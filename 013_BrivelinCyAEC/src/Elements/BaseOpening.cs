@@ -556,7 +556,7 @@ namespace Brivelin.CyAEC.Elements
 				contour.ScaleTo(this.Width , this.Height);
 				Poly2 retval = contour.GetPolygon();
 				
-				retval.Winding = CyMath.Util.WindingRule.CYGEO_CCW;
+				retval.Winding = CyMath.Util.WindingRule.CounterClockwise;
 			    BaseOpeningProperties opProps = this.OpeningProps;
 
 				switch(contourType)
@@ -565,7 +565,7 @@ namespace Brivelin.CyAEC.Elements
 					{
 						if(opProps != null && opProps.RabbetType == RabbetType.Outside)
 						{
-							opProps.YL(retval);
+							opProps.ApplyRabbet2D(retval);
 						}
 						break;
 					}
@@ -573,7 +573,7 @@ namespace Brivelin.CyAEC.Elements
 					{
 						if(opProps != null && opProps.RabbetType == RabbetType.Inside)
 						{
-							opProps.YL(retval);
+							opProps.ApplyRabbet2D(retval);
 						}
 						break;
 					}
@@ -603,7 +603,7 @@ namespace Brivelin.CyAEC.Elements
 			{
 				return null;
 			}
-			return openingPoly.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
+			return openingPoly.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
 		}
 		/// <summary>
 		/// Gets a Poly3List that describes the opening.
@@ -663,7 +663,7 @@ namespace Brivelin.CyAEC.Elements
 				}
 			}
 			retval.Closed = true;
-			opProps.YL(retval);
+			opProps.ApplyMitre3D(retval);
 			return retval;
 		}
 		/// <summary>
@@ -1112,14 +1112,14 @@ namespace Brivelin.CyAEC.Elements
 			{
 				efPoly2.Flip(false , true);
 			}
-			efPoly2.Winding = CyMath.Util.WindingRule.CYGEO_CCW;
+			efPoly2.Winding = CyMath.Util.WindingRule.CounterClockwise;
 			if(useSolidOverlap && objectProperties != null)
 			{
 				if(objectProperties.ParapetHeight.NearZero())
 				{
 					// set the minimum height of the opening at the bottom to a constant so that all openings
 					// are well connected to the floor
-					OpeningObjectProperties.YL(efPoly2 , 0.01);
+					OpeningObjectProperties.EnlargeOpeningPolygon(efPoly2 , 0.01);
 				}
 			}
 			Poly2 flipped2DPoly = (Poly2) efPoly2.Clone();
@@ -1128,7 +1128,7 @@ namespace Brivelin.CyAEC.Elements
 			{
 				flipped2DPoly.Rotate(this.refNormalRotation);
 			}
-			Poly3 parallelPoly = flipped2DPoly.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
+			Poly3 parallelPoly = flipped2DPoly.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
 
 			if(this.mirrorOpeningSolid)
 			{
@@ -1137,8 +1137,8 @@ namespace Brivelin.CyAEC.Elements
 			}
 			if(ops != null) 
 			{
-				ops.YL(this);            
-				ops.YL(this.parentDepth);
+				ops.ApplyLayerInfo(this);            
+				ops.ApplyDepthLimit(this.parentDepth);
 			}
 			Solid retval = new Solid();			
 			if(ops == null || ops.RabbetType == RabbetType.None)
@@ -1177,14 +1177,14 @@ namespace Brivelin.CyAEC.Elements
 					{
 						localCCWRoofSlope = roofWindow.ParentRoofCrease.Pitch;
 					}
-					rwProps.YL(ssPoly2 , shiftedContourDepth , localCCWRoofSlope);
+					rwProps.UpdateReveals(ssPoly2 , shiftedContourDepth , localCCWRoofSlope);
 					if(!this.refNormalRotation.NearZero())
 					{
 						ssPoly2.Rotate(this.refNormalRotation);
 						efPoly2CC.Rotate(this.refNormalRotation);
 					}
-					Poly3 upperPoly = ssPoly2.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
-					Poly3 upperPolyCC = efPoly2CC.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
+					Poly3 upperPoly = ssPoly2.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
+					Poly3 upperPolyCC = efPoly2CC.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
 					newFacetHeight = this.parentDepth - maxShift - this.elementContour.ElementThickness + this.solidDeeperInside;
 					if(useSolidOverlap) newFacetHeight += 0.01;
 					if(newFacetHeight > 0)
@@ -1218,15 +1218,15 @@ namespace Brivelin.CyAEC.Elements
 						Poly2 ssPoly2Opposite = (Poly2) efPoly2.Clone();
 						double depthShift = ops.RabbetDepth + this.solidDeeperOutside;
 						if(useSolidOverlap) depthShift += 0.01;
-						ops.YL(ssPoly2 ,          true , depthShift , newFacetHeight);
-						ops.YL(ssPoly2Opposite , false , depthShift , newFacetHeight);
+						ops.ApplyMitre2D(ssPoly2 ,          true , depthShift , newFacetHeight);
+						ops.ApplyMitre2D(ssPoly2Opposite , false , depthShift , newFacetHeight);
 						if(!this.refNormalRotation.NearZero())
 						{
 							ssPoly2.Rotate(this.refNormalRotation);
 							ssPoly2Opposite.Rotate(this.refNormalRotation);
 						}
-						Poly3 poly1 = ssPoly2.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
-						Poly3 poly2 = ssPoly2Opposite.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
+						Poly3 poly1 = ssPoly2.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
+						Poly3 poly2 = ssPoly2Opposite.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
 						poly2.Translate(CyMath.Vector3.unitY * newFacetHeight);
 						retval.PolyBox(poly1 , poly2);
 					}
@@ -1249,12 +1249,12 @@ namespace Brivelin.CyAEC.Elements
 				retval.Translate(0 , parentUpShift , 0);
 				Solid subSolid = new Solid();
 				flipped2DPoly = (Poly2) efPoly2.Clone();
-				ops.YL(flipped2DPoly);
+				ops.ApplyRabbet2D(flipped2DPoly);
 				if(!this.refNormalRotation.NearZero())
 				{
 					flipped2DPoly.Rotate(this.refNormalRotation);
 				}
-				parallelPoly = flipped2DPoly.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
+				parallelPoly = flipped2DPoly.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
 				newFacetHeight = ops.RabbetDepth + this.solidDeeperOutside;
 				if(useSolidOverlap) newFacetHeight += 0.01;
 				subSolid.Sweep(parallelPoly , CyMath.Vector3.unitY * newFacetHeight);
@@ -1271,12 +1271,12 @@ namespace Brivelin.CyAEC.Elements
 				retval.Translate(0 , parentUpShift , 0);
 				Solid subSolid = new Solid();
 				flipped2DPoly = (Poly2) efPoly2.Clone();
-				ops.YL(flipped2DPoly);
+				ops.ApplyRabbet2D(flipped2DPoly);
 				if(!this.refNormalRotation.NearZero())
 				{
 					flipped2DPoly.Rotate(this.refNormalRotation);
 				}
-				parallelPoly = flipped2DPoly.Raise(CyMath.Util.AxisType.CYGEO_Y , Plane.planeXZ);
+				parallelPoly = flipped2DPoly.Raise(CyMath.Util.AxisType.YAxis , Plane.planeXZ);
 				newFacetHeight = this.parentDepth - ops.RabbetDepth + this.solidDeeperInside;
 				if(useSolidOverlap) newFacetHeight += 0.01;
 				subSolid.Sweep(parallelPoly , CyMath.Vector3.unitY * newFacetHeight);
@@ -1892,7 +1892,7 @@ namespace Brivelin.CyAEC.Elements
             {
                 return null;
             }
-            Poly2List polyClipRes = Poly2Clipper.Clip(Poly2Clipper.OperationType.CLIP_INTERSECTION, nichePoly, envelopePoly2);
+            Poly2List polyClipRes = Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, nichePoly, envelopePoly2);
             if (polyClipRes != null && polyClipRes.Count >= 1)
             {
                 nichePoly.CopyValuesFrom(polyClipRes[0]);

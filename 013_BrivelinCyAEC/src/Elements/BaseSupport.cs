@@ -63,7 +63,7 @@ namespace Brivelin.CyAEC.Elements
     /// Called when construct from catalog.
     /// </summary>
     internal BaseSupport(BaseSupportProperties L)
-      : base(null)
+      : base((Brivelin.CyCore.Document)null)
     {
       int pos = this.objectProps.Add(L);
       L.Materials.InstantiateVisuMaterials(true);
@@ -361,8 +361,8 @@ namespace Brivelin.CyAEC.Elements
     public bool CanDoModification(ResizeModifications modification)
     {
       if (FlagSet.AnyFlagsSet(modification,
-                              (ResizeModifications.StretchP2 |
-                               ResizeModifications.StretchP3)))
+                              (ResizeModifications.Resize |
+                               ResizeModifications.Resize)))
       {
         // only resizing at P1 allowed
         return false;

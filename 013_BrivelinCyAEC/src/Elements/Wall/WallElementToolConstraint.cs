@@ -393,7 +393,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                     // t receives the point's projection parameter along the line, with 0 at p1 and
                     // 1 at p2.
-                    line.OnLineSegment(point, float.Epsilon, ref t); // project our point "point" onto the target line
+                    line.OnLineSegment(point, float.Epsilon, out t); // project our point "point" onto the target line
                     if ((t < lowerBoundary) ||
                         (t > upperBoundary))
                     {
@@ -528,7 +528,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         {
                             this.mCursoringObject.ConstructSolidGeometry();
                         
-                            tool.UpdateAllViews(ViewUpdateReason.Minimum);
+                            tool.UpdateAllViews(ViewUpdateReason.ReplaceCursor);
                         } // End if...
                     } // End if...
                     // The state is copied, not the reference, so the next call compares against

@@ -88,7 +88,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 
 		private StairCurve mCurveWalkingLineRight;
 
-		internal A.JJ jl;
+		internal A.WinderDistributor jl;
 
 		internal A.VR jm;
 
@@ -332,10 +332,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10504)));
 				}
-				jl = new A.JJ(this);
+				jl = new A.WinderDistributor(this);
 				// Capacity of one group per input point plus one, which is the most groups the
 				// loop below can register.
-				jl.L(mProps.InputPolygon.Points.Count + 1);
+				jl.Reset(mProps.InputPolygon.Points.Count + 1);
 				if (!walkingLine.H(mProps.StairSteps - 1, mProps.Going, mProps.StepHeight))
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10504)));
@@ -424,7 +424,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						}
 						// cntGroups advances only when the group was accepted, so rejected groups
 						// leave no gap in the numbering.
-						if (!repeat && jl.M(cntGroups, startPos, endPos))
+						if (!repeat && jl.SetZoneRange(cntGroups, startPos, endPos))
 						{
 							cntGroups++;
 						}
@@ -436,17 +436,17 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				double rangeStart = 0.0;
 				double rangeEnd = walkingLine.Lenght - 0.5 * mProps.Going;
 				int index = 0;
-				while (index < jl.L.Count)
+				while (index < jl.Zones.Count)
 				{
-					A.BJ current = jl.L[index];
+					A.WinderZone current = jl.Zones[index];
 					// Reads one entry past the current index for the last group. This relies on
 					// the collection's indexer returning null there rather than throwing.
-					A.BJ next = jl.L[index + 1];
+					A.WinderZone next = jl.Zones[index + 1];
 					if (next != null)
 					{
-						rangeEnd = 0.5 * (current.kb + next.ka);
+						rangeEnd = 0.5 * (current.End + next.Start);
 					}
-					current.P(rangeStart, rangeEnd);
+					current.SetBounds(rangeStart, rangeEnd);
 					rangeStart = rangeEnd;
 					rangeEnd = walkingLine.Lenght - 0.5 * mProps.Going;
 					index++;
@@ -454,48 +454,48 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				bool retry = true;
 				bool valid = false;
 				long pass = 0L;
-				int cntDivisions = jl.L.Count;
+				int cntDivisions = jl.Zones.Count;
 				// Minimum difference, 0.08 m, that the balancing tries to keep between adjacent
 				// values. Entries below it are adjusted and the pass is retried.
 				double minDifference = 0.08;
-				jl.L(3, 0.0);
+				jl.PrepareZones(3, 0.0);
 				retry = true;
 				pass = 0L;
 				// Up to 10 full balancing passes. A pass is retried when any group fails, the
 				// overall check fails, or a difference stays below minDifference.
 				for (; retry && pass < 10; pass++)
 				{
-					jl.L();
+					jl.ResetCurves();
 					index = 0;
 					valid = true;
 					for (; index < cntDivisions && valid; index++)
 					{
-						valid = jl.L[index].L();
+						valid = jl.Zones[index].Distribute();
 					}
 					if (!valid)
 					{
-						jl.acg();
+						jl.IncreaseAllSpreads();
 					}
 					else
 					{
-						retry = !jl.M();
+						retry = !jl.ProjectRightCurve();
 						if (retry)
 						{
-							jl.acg();
+							jl.IncreaseAllSpreads();
 						}
 						else
 						{
 							for (index = 0; index < cntDivisions; index++)
 							{
-								if (jl.acd(index) < minDifference)
+								if (jl.UpdateMinGoing(index) < minDifference)
 								{
-									jl.ace(index);
+									jl.IncreaseSpread(index);
 									retry = true;
 								}
 							}
 							if (!retry)
 							{
-								retry = jl.acf() < minDifference;
+								retry = jl.GetMinGoing() < minDifference;
 							}
 						}
 					}
@@ -510,19 +510,19 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						double limit = minDifference / (double)(1 + pass);
 						for (index = 0; index < cntDivisions; index++)
 						{
-							if (jl.acd(index) < limit)
+							if (jl.UpdateMinGoing(index) < limit)
 							{
-								jl.M(index, limit);
+								jl.SetOffset(index, limit);
 							}
 						}
-						jl.L();
+						jl.ResetCurves();
 						for (index = 0; index < cntDivisions; index++)
 						{
-							jl.L[index].L();
+							jl.Zones[index].Distribute();
 						}
-						if (jl.M())
+						if (jl.ProjectRightCurve())
 						{
-							retry = jl.acf() < limit - 1E-08;
+							retry = jl.GetMinGoing() < limit - 1E-08;
 						}
 						else
 						{
@@ -555,7 +555,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 
 		private void ComputeElementPositions(StairCurve curve, double distance)
 		{
-			Vector2List spline = curve.CreateSpline(0.0, withArcline: false);
+			Vector2List spline = curve.CreateSpline(0.0, top: false);
 			foreach (CurveBaseEle curveBaseEle in curve.Elements)
 			{
 				if (curveBaseEle.ClippSpline(spline) != null)
@@ -589,9 +589,9 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			StairCurve curveRight = CreateHandrailCurve(railDist, 0.1, CurveBorderRight);
 			// Steps are redistributed onto the handrail curves so element positions match the
 			// rail, not the stair border.
-			jl.L(withArcline: true, curveLeft, curveRight);
+			jl.ProjectSteps(true, curveLeft, curveRight);
 			StairCurve railCurve = (isLeft ? curveLeft : curveRight);
-			Vector2List spline = railCurve.CreateSpline(0.0, withArcline: true);
+			Vector2List spline = railCurve.CreateSpline(0.0, top: true);
 			foreach (CurveBaseEle curveBaseEle in railCurve.Elements)
 			{
 				Vector2List clipped = curveBaseEle.ClippSpline(spline);
@@ -749,9 +749,9 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			StairCurve railCurve = null;
 			StairCurve curveLeft = CreateHandrailCurve(0.0 - railDist, 0.1, CurveBorderLeft);
 			StairCurve curveRight = CreateHandrailCurve(railDist, 0.1, CurveBorderRight);
-			jl.L(withArcline: true, curveLeft, curveRight);
+			jl.ProjectSteps(true, curveLeft, curveRight);
 			railCurve = (isLeft ? curveLeft : curveRight);
-			Vector2List spline = railCurve.CreateSpline(0.0, withArcline: true);
+			Vector2List spline = railCurve.CreateSpline(0.0, top: true);
 			return M(isLeft, handrail, railCurve, spline);
 		}
 
@@ -779,7 +779,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				{
 					continue;
 				}
-				Vector2List clipped = CurveBaseEle.ClippSpline(nClippToStart: true, element.StartX, element.EndX, spline);
+				Vector2List clipped = CurveBaseEle.ClippSpline(true, element.StartX, element.EndX, spline);
 				if (clipped == null)
 				{
 					continue;
@@ -1061,7 +1061,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				double railDist = handrail.HandrailWidth / 2.0;
 				StairCurve curveLeft = CreateHandrailCurve(0.0 - railDist, 0.1, CurveBorderLeft);
 				StairCurve curveRight = CreateHandrailCurve(railDist, 0.1, CurveBorderRight);
-				jl.L(withArcline: true, curveLeft, curveRight);
+				jl.ProjectSteps(true, curveLeft, curveRight);
 				StairCurve railCurve = ((handrail != mProps.HandrailLeft) ? curveRight : curveLeft);
 				SolidCollList solidCollList = new SolidCollList();
 				NcTree ncTree = new NcTree();
@@ -1074,13 +1074,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					form = handrail.Handrailform;
 					// The spline is offset by half the profile thickness, up for the handrail and
 					// down for the foot rail, so the profile rests on or hangs from the curve.
-					spline = railCurve.CreateSpline(0.5 * handrail.HandrailThickness, withArcline: true);
+					spline = railCurve.CreateSpline(0.5 * handrail.HandrailThickness, top: true);
 				}
 				else
 				{
 					rectSize = new Vector2(handrail.FoodrailWidth, handrail.FoodrailThickness);
 					form = handrail.Foodrailform;
-					spline = railCurve.CreateSpline(-0.5 * handrail.FoodrailThickness, withArcline: true);
+					spline = railCurve.CreateSpline(-0.5 * handrail.FoodrailThickness, top: true);
 				}
 				Poly2 polyCross = CreatePolyCross(form, rectSize);
 				Vector3List mainPoints = new Vector3List();
@@ -1480,8 +1480,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				for (int k = 1; k < curveBaseEleCollection.Count; k++)
 				{
 					A.MJ joint = null;
-					A.NR previous = curveBaseEleCollection[k - 1] as A.NR;
-					A.NR next = curveBaseEleCollection[k] as A.NR;
+					A.ArcStairCurve previous = curveBaseEleCollection[k - 1] as A.ArcStairCurve;
+					A.ArcStairCurve next = curveBaseEleCollection[k] as A.ArcStairCurve;
 					if (curve.P(previous, next, out joint))
 					{
 						joints.L(joint);
@@ -1490,7 +1490,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				if (curve.L(2 * segments.Count + 1))
 				{
 					int index = 0;
-					if (curve.L(mProps.AngleOnStarting, (A.NR)curveBaseEleCollection[0]))
+					if (curve.L(mProps.AngleOnStarting, (A.ArcStairCurve)curveBaseEleCollection[0]))
 					{
 						index++;
 					}
@@ -1529,7 +1529,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							index++;
 						}
 					}
-					if (curve.L(index, mProps.AngleOnEnd, curveBaseEleCollection[curveBaseEleCollection.Count - 1] as A.NR))
+					if (curve.L(index, mProps.AngleOnEnd, curveBaseEleCollection[curveBaseEleCollection.Count - 1] as A.ArcStairCurve))
 					{
 						index++;
 					}
@@ -1761,7 +1761,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10504)));
 				}
-				if (!jl.L(withArcline: false, borderLeft, borderRight))
+				if (!jl.ProjectSteps(false, borderLeft, borderRight))
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10504)));
 				}
@@ -1886,13 +1886,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			if (left.Stairs.Count < 1 || right.Stairs.Count < 1)
 			{
-				jl.L(withArcline: true, left, right);
+				jl.ProjectSteps(true, left, right);
 			}
 			StairStepBaseCollection stairStepBaseCollection = new StairStepBaseCollection();
 			for (int i = 0; i <= CurveWalkingLine.CntSteps; i++)
 			{
 				StairStepBase value = stepTemplate.newStep(this, i);
-				stairStepBaseCollection.L(value);
+				stairStepBaseCollection.Add(value);
 			}
 			return stairStepBaseCollection;
 		}
@@ -1901,13 +1901,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			if (sCBase.CurveBorderLeft.Stairs.Count < 1 || sCBase.CurveBorderRight.Stairs.Count < 1)
 			{
-				jl.L(withArcline: true, sCBase.CurveBorderLeft, sCBase.CurveBorderRight);
+				jl.ProjectSteps(true, sCBase.CurveBorderLeft, sCBase.CurveBorderRight);
 			}
 			StairStepBaseCollection stairStepBaseCollection = new StairStepBaseCollection();
 			for (int i = 0; i <= sCBase.CurveWalkingLine.CntSteps; i++)
 			{
 				StairStepBase value = stepTemplate.newStep(sCBase, i);
-				stairStepBaseCollection.L(value);
+				stairStepBaseCollection.Add(value);
 			}
 			return stairStepBaseCollection;
 		}
@@ -2033,7 +2033,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				// the solid covers the top landing.
 				if (curve.Elements.IndexOf(element) == curve.Elements.Count - 1 && jm == A.VR.M)
 				{
-					double lastGoing = A.SR.M(withLastStepExtendet: true, mProps.StepHeight, mProps.Going, mProps.FlightpanelThickness);
+					double lastGoing = A.SR.CalculateSlopeOffset(true, mProps.StepHeight, mProps.Going, mProps.FlightpanelThickness);
 					extension = mProps.Going;
 					skipLast = 0;
 					if (curve.Stairs.Count > 1)
@@ -2442,8 +2442,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				mAddHeight = addHeight;
 				Poly3List faces = new Poly3List();
 				double splineOffset = offset;
-				Vector2List splineLeft = CurveBorderLeft.CreateSpline(splineOffset, withArcline: false);
-				Vector2List splineRight = CurveBorderRight.CreateSpline(splineOffset, withArcline: false);
+				Vector2List splineLeft = CurveBorderLeft.CreateSpline(splineOffset, top: false);
+				Vector2List splineRight = CurveBorderRight.CreateSpline(splineOffset, top: false);
 				Poly3List sidesLeft = M(false, A.ER.M, splineLeft, CurveBorderLeft);
 				Poly3List sidesRight = M(false, A.ER.M, splineRight, CurveBorderRight);
 				faces.Add(CreateStartFace(sidesLeft, sidesRight, aboveStair, addHeight));

@@ -1,0 +1,283 @@
+namespace Brivelin.CyNcStruct
+{
+    using System;
+    using Brivelin.CyMath;
+    using Brivelin.CyMath.Collections;
+    using Brivelin.CyMath.Geo2D;
+    using Brivelin.CyMath.Geo3D;
+    using Brivelin.CySolid;
+    using Brivelin.CyNcStruct.Lib3D;
+    using Brivelin.CyNcStruct.Solids;
+    using Brivelin.PrilaZo;
+
+    /// <summary>
+    /// Balken- und Gruppenknoten: ein Balken ist ein Knoten, dessen Bewegung die Achslage ist und
+    /// dessen Solid ein Quader (Länge, Breite, Höhe) ist, nach der Achslage (eAxisPosture) verschoben.
+    /// </summary>
+    public partial class NcNode
+    {
+        /// <summary>
+        /// Logischer Knoten (nur Gruppe, ohne eigenes Solid) unter diesem Knoten.
+        /// </summary>
+        public NcNode CreateLogicalNode(string name)
+        {
+            NcNode node = new NcNode(this);
+            node.Name = name;
+            node.mLogical = true;
+            return this.AddClient(node);
+        }
+
+        /// <summary>
+        /// Balken längs der Achse axis (Org bis End) unter diesem Knoten.
+        /// </summary>
+        public NcNode CreateBeamNode(bool withBeams, string name, RayXYZ axis, eAxisPosture posture, double width, double height, int matID)
+        {
+            if (axis == null || axis.Dir.Length < 1e-9) return null;
+            return CreateBeamNode(withBeams, name, Matrix34.FromTwoPoints(axis.Org, axis.End), posture, axis.Dir.Length, width, height, matID);
+        }
+
+        /// <summary>
+        /// Balken der Länge length längs der x-Achse von matrix unter diesem Knoten.
+        /// </summary>
+        public NcNode CreateBeamNode(bool withBeams, string name, Matrix34 matrix, eAxisPosture posture, double length, double width, double height, int matID)
+        {
+            try
+            {
+                NcNode node = new NcNode(this);
+                node.Name = name;
+                node.MaterialID = matID;
+                node.Movements.Add(new NcMovementMatrix(matrix));
+                node.Parameter.Set(new NcPara(Grammar.LEN, length, null));
+                node.Parameter.Set(new NcPara(Grammar.WDT, width, null));
+                node.Parameter.Set(new NcPara(Grammar.HGT, height, null));
+
+                SolidBrick brick = new SolidBrick(node, name, "&" + Grammar.LEN, "&" + Grammar.WDT, "&" + Grammar.HGT);
+                brick.MaterialID = matID;
+                string[] offset = PostureOffset(posture);
+                brick.Movements.Add(new NcMovementTranslation("&" + Grammar.LEN + "*0.5", offset[0], offset[1]));
+                node.Solids.Add(brick);
+                this.AddClient(node);
+                node.ComputeMovementsAndParameter();
+                return node;
+            }
+            catch (Exception LogE)
+            {
+                Logging.Log(this, LogE.StackTrace);
+            }
+            return null;
+        }
+
+        /// <summary>
+        /// Balken aus dem Querschnitt cross (in y, z seines Systems), von Punkt zu Punkt der Bahn
+        /// points (Welt) gezogen; das System ist matrix (x längs des Balkens der Länge length), der
+        /// Querschnitt steht in seiner y-z-Ebene.
+        /// </summary>
+        public NcNode CreateBeamNode(bool withBeams, string name, Matrix34 matrix, double length, Vector3List points, Poly2 cross, int matID)
+        {
+            Matrix34 toLocal = Matrix34.Invert(matrix);
+            Vector3List local = new Vector3List();
+            foreach (Vector3 p in points) local.Add(toLocal.MultPoint(p));
+            return CreateSweptBeam(name, matrix, local, cross, null, matID);
+        }
+
+        /// <summary>
+        /// Balken aus dem Querschnitt cross längs der Bahn points (Welt); der Querschnitt steht
+        /// senkrecht zur Grundrissrichtung von axis (y waagrecht quer, z nach oben).
+        /// </summary>
+        public NcNode CreateBeamNode(bool withBeams, string name, RayXYZ axis, Vector3List points, Poly2 cross, int matID)
+        {
+            Vector3 dir = new Vector3(axis.Dir.x, axis.Dir.y, 0.0);
+            Matrix34 frame = dir.Length < 1e-9 ? new Matrix34() : Matrix34.FromTwoPoints(new Vector3(0, 0, 0), dir);
+            return CreateSweptBeam(name, null, points, cross, frame, matID);
+        }
+
+        /// <summary>
+        /// Balken aus dem Querschnitt cross längs der Bahn points (Welt), der Querschnitt an jedem
+        /// Stück senkrecht zu ihm.
+        /// </summary>
+        public NcNode CreateBeamNode(bool endLogicalNode, string name, Vector3List points, Poly2 cross, int matID)
+        {
+            return CreateSweptBeam(name, null, points, cross, null, matID);
+        }
+
+        // Ein Stück (SolidFix) je Bahnabschnitt: der Querschnitt in der y-z-Ebene von frame (ohne
+        // frame: das System des Abschnitts), an den Anfangspunkt gesetzt und zum Endpunkt gezogen.
+        private NcNode CreateSweptBeam(string name, Matrix34 placement, Vector3List points, Poly2 cross, Matrix34 frame, int matID)
+        {
+            try
+            {
+                if (points == null || points.Count < 2 || cross == null || cross.Points.Count < 3) return null;
+                NcNode node = new NcNode(this);
+                node.Name = name;
+                node.MaterialID = matID;
+                if (placement != null) node.Movements.Add(new NcMovementMatrix(placement));
+                for (int i = 0; i + 1 < points.Count; i++)
+                {
+                    Vector3 a = points[i], b = points[i + 1];
+                    if ((b - a).Length < 1e-9) continue;
+                    Matrix34 m = frame != null ? new Matrix34(frame) : Matrix34.FromTwoPoints(new Vector3(0, 0, 0), b - a);
+                    m = m * Matrix34.Translation(a.x, a.y, a.z);
+                    Poly3 section = new Poly3();
+                    foreach (Vector2 v in cross.Points) section.Points.Add(m.MultPoint(0.0, v.x, v.y));
+                    Solid piece = new Solid();
+                    piece.Sweep(section, b - a, matID, matID, matID);
+                    SolidFix fix = new SolidFix(node, name, piece);
+                    fix.MaterialID = matID;
+                    node.Solids.Add(fix);
+                }
+                return this.AddClient(node);
+            }
+            catch (Exception LogE)
+            {
+                Logging.Log(this, LogE.StackTrace);
+            }
+            return null;
+        }
+
+        /// <summary>
+        /// Hängt eine Kopie des Vorlageknotens an, so dass seine Globalmatrix matrix ist.
+        /// </summary>
+        public NcNode PlaceTemplateNode(bool withBeams, NcNode template, Matrix34 matrix)
+        {
+            if (template == null || matrix == null) return null;
+            NcNode copy = this.InsertBough(template);
+            if (copy == null) return null;
+            Matrix34 parent = this.ComputeGlobalMatrix();
+            copy.Movements.Add(new NcMovementMatrix(parent == null ? matrix : matrix * Matrix34.Invert(parent)));
+            copy.mMatrix = null;
+            return copy;
+        }
+
+        /// <summary>
+        /// Hängt eine Kopie des Vorlageknotens längs ray an (x der Vorlage auf ray, um angle um x gedreht).
+        /// </summary>
+        public NcNode PlaceTemplateNode(bool withBeams, NcNode template, RayXYZ ray, double angle)
+        {
+            if (ray == null || ray.Dir.Length < 1e-9) return null;
+            return PlaceTemplateNode(withBeams, template, Matrix34.RotationX(angle) * Matrix34.FromTwoPoints(ray.Org, ray.End));
+        }
+
+        /// <summary>
+        /// Sägt den Balken an plane ab (was auf der dem Balken abgewandten Seite liegt), die Ebene um
+        /// offset nach außen verschoben; point ist das Balkenende dort.
+        /// </summary>
+        public bool BeamTrimOnPlane(Vector3 point, PlanePN plane, double offset)
+        {
+            double l, w, h;
+            Matrix34 box;
+            if (plane == null || !GetBeamBox(true, out l, out w, out h, out box)) return false;
+            Vector3 normal = plane.Normal;
+            if (Vector3.DotProduct(box.Origin - plane.Point, normal) > 0.0) normal = normal * -1.0;
+            return Brivelin.CyNcStruct.CAM.CncSaws.CNC_PlaceSaw(this, plane.Point + normal, new PlanePN(plane.Point, normal), null, offset) != null;
+        }
+
+        /// <summary>
+        /// Platte: die Kontur contour (in x, y von matrix) um thickness in Richtung direction gezogen.
+        /// </summary>
+        public NcNode CreateSlabNode(bool withBeams, string name, Matrix34 matrix, Poly2 contour, Vector3 direction, double thickness, int matID)
+        {
+            try
+            {
+                NcNode node = new NcNode(this);
+                node.Name = name;
+                node.MaterialID = matID;
+                node.Movements.Add(new NcMovementMatrix(matrix));
+                Vector3 dir = Vector3.Normalize(direction);
+                SolidSlab slab = new SolidSlab(node, name, null, null, null, null, new NcParaCollection(), new NcParaCollection());
+                slab.Parameter[0].mVal.dVal = thickness;
+                slab.Parameter[1].mVal.dVal = dir.x;
+                slab.Parameter[2].mVal.dVal = dir.y;
+                slab.Parameter[3].mVal.dVal = dir.z;
+                slab.MaterialID = matID;
+                slab.SetBottomPolyKoords(contour);
+                node.Solids.Add(slab);
+                return this.AddClient(node);
+            }
+            catch (Exception LogE)
+            {
+                Logging.Log(this, LogE.StackTrace);
+            }
+            return null;
+        }
+
+        /// <returns>Mitte des Querschnitts (y, z) von der Achse aus, als Ausdrücke der Knotenparameter.</returns>
+        private static string[] PostureOffset(eAxisPosture posture)
+        {
+            string halfW = "&" + Grammar.WDT + "*0.5", halfH = "&" + Grammar.HGT + "*0.5";
+            switch (posture)
+            {
+                case eAxisPosture.eYPos: return new string[] { "0", "0-" + halfH };
+                case eAxisPosture.eYNeg:
+                case eAxisPosture.XL: return new string[] { "0", halfH };
+                case eAxisPosture.eZPos: return new string[] { halfW, "0-" + halfH };
+                case eAxisPosture.eZNeg: return new string[] { "0-" + halfW, "0-" + halfH };
+                case eAxisPosture.WYPosUpBinde: return new string[] { halfW, halfH };
+                case eAxisPosture.WYNegUpBinde: return new string[] { "0-" + halfW, halfH };
+                default: return new string[] { "0", "0" };
+            }
+        }
+
+        /// <summary>
+        /// Quader des Balkens: Länge, Breite, Höhe und die Matrix seiner Mitte (global oder zum Vater).
+        /// </summary>
+        internal bool GetBeamBox(bool global, out double length, out double width, out double height, out Matrix34 boxMatrix)
+        {
+            length = width = height = 0.0;
+            boxMatrix = null;
+            SolidBrick brick = this.GetSolid(0) as SolidBrick;
+            if (brick == null) return false;
+            length = brick.Parameter[0].mVal.dVal;
+            width = brick.Parameter[1].mVal.dVal;
+            height = brick.Parameter[2].mVal.dVal;
+            Matrix34 solidLocal, nodeLocal;
+            int cnt;
+            brick.ComputeLocalMatrix(out solidLocal, out cnt);
+            if (global)
+            {
+                nodeLocal = this.ComputeGlobalMatrix();
+            }
+            else
+            {
+                this.ComputeLocalMatrix(out nodeLocal, out cnt);
+            }
+            boxMatrix = (solidLocal ?? new Matrix34()) * (nodeLocal ?? new Matrix34());
+            return true;
+        }
+
+        /// <summary>
+        /// Verschiebt den Knoten um matrix (nach seiner bisherigen Lage). Ohne withBeams behalten
+        /// die Kindknoten ihre Lage.
+        /// </summary>
+        public bool TransformCoordinates(bool withBeams, Matrix34 matrix)
+        {
+            try
+            {
+                if (matrix == null) return false;
+                this.Movements.Add(new NcMovementMatrix(matrix));
+                this.mMatrix = null;
+                if (!withBeams)
+                {
+                    Matrix34 inverse = Matrix34.Invert(matrix);
+                    foreach (NcNode client in this.mClients)
+                    {
+                        client.Movements.Add(new NcMovementMatrix(inverse));
+                        client.mMatrix = null;
+                    }
+                }
+                return true;
+            }
+            catch (Exception LogE)
+            {
+                Logging.Log(this, LogE.StackTrace);
+            }
+            return false;
+        }
+
+        /// <returns>true, wenn point näher am Anfang als am Ende des Balkens liegt.</returns>
+        public bool BeamIsPointOnBegin(Vector3 point)
+        {
+            RayXYZ axis = new NcPage(this, eRefPageTyp.eCenter).GetRay(0.0, 0.0);
+            return (point - axis.Org).Length <= (point - axis.End).Length;
+        }
+    }
+}
