@@ -448,6 +448,7 @@ namespace Brivelin.CyAEC.Elements
             {
                 s.MaterialInfo = LayoutProps.Materials[layerIndex];
             }
+            AddToMaterialCache(poly, layerIndex, s);
             // Solids are appended in the order of the calls, so layer indexes match only when the
             // layers are built in order starting from 0.
             Solids.Add(s);
