@@ -7,6 +7,10 @@ namespace Brivelin.CyAEC
     /// </summary>
     internal static class AecConstants
     {
+        // the terrain's control point and surface materials (loaded by name)
+        internal const string MatControlPointSurface = "MatControlPointSurface";
+        internal const string MatSurface = "MatSurface";
+
         internal static class Resource
         {
             internal const string AEC_TABLES_CONFIG_FILE_NAME = "AEC_TABLES_CONFIG_FILE_NAME";

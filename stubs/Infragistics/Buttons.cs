@@ -8,7 +8,7 @@ using System.Windows.Forms;
 namespace Infragistics.Win.Misc
 {
     public enum GroupBoxBorderStyle { Default, None, Rectangular3D, RectangularDouble, RectangularSolid, RectangularInset, RoundedEtched, HeaderDouble, HeaderSolid, Rounded, RectangularDoubleSolid, RoundedSoftBorder }
-    public enum SplitButtonDisplayStyle { Default, DropDownButtonOnly, SplitButton }
+    public enum SplitButtonDisplayStyle { Default, DropDownButtonOnly, SplitButton, DropDownListOnly }
     public enum SplitButtonStyle { Default, PopupMenu, Popup }
 
     /// <summary>A push button; its appearance image is shown beside the text.</summary>

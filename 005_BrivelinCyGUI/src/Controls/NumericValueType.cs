@@ -19,6 +19,8 @@ namespace Brivelin.CyGUI.Controls
         Volume,   
         CustomHatchDistance,
         // names of other versions the 013 files use: same-meaning values, the rest added at the end.
-        InputUnitsOnly
+        InputUnitsOnly,
+        Distance = Length,
+        AbsoluteLength = Length
 	}
 }

@@ -110,6 +110,22 @@ namespace Brivelin.CyCore.Collections
 		}
 
 		/// <summary>
+		/// Each property object of the source copies its values into the one of its type here
+		/// (a clone is added where this list has none).
+		/// </summary>
+		public void CopyValuesFrom(BasePropertiesCollList source)
+		{
+			if (source == null || source == this) return;
+			foreach (BaseProperties props in (ArrayList)source)
+			{
+				if (props == null) continue;
+				BaseProperties own = GetTypedObject(props.GetType());
+				if (own != null) own.CopyValuesFrom(props);
+				else Add((BaseProperties)props.Clone());
+			}
+		}
+
+		/// <summary>
 		/// A new list holding a clone of each property object (null stays null).
 		/// </summary>
 		public BasePropertiesCollList Copy()

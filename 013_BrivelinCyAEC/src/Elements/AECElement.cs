@@ -645,7 +645,7 @@ namespace Brivelin.CyAEC.Elements
 					}
 
 					bool changeTextureTransforms = false;
-					IBasePropertiesEnumerator it = ObjectProps.GetEnumerator();
+					IBasePropertiesEnumerator it = objectProps.GetEnumerator();
 					{
 						while (it.MoveNext())
 						{

@@ -222,7 +222,7 @@ namespace Brivelin.CyAEC.Elements
         {
             get
             {
-                Unit thicknessUnit = Application.Settings.Unit.Units[UnitTypes.Length];
+                Unit thicknessUnit = Application.Settings.Unit.Units[(int)UnitType.Length];
 
                 if (thicknessUnit != null)
                     return String.Format("{0}, {1}", base.ItemDescription,

@@ -474,7 +474,7 @@ namespace Brivelin.CyAEC.Elements
 				// Sketchup has y-up direction and that information should be reversed by the texture matrix.
 				// At that time the geometry transformation is not done yet. This means that y-up information is valid for the local
 				// space and should be reversed by the material's texture matrix.
-                st.TextureMatrixInverted = new Matrix34( new Vector3( 0.0, 0.0, 0.0), new Vector3( props.Width, 0.0, 0.0));
+                st.TextureMatrixInverted = new Matrix34( new Vector3( 0.0, 0.0, 0.0), new Vector3( props.Width, 0.0, 0.0), true);
                 
                 // Transform main body
                 double locY = -0.5 * props.Width;
@@ -863,7 +863,7 @@ namespace Brivelin.CyAEC.Elements
 
                 // Make intersection solid
                 Solid interSol = Solid.Difference(mainSolid, this.solids[0]);
-   				interSol.TextureMatrixInverted = new Matrix34( new Vector3( 0.0, 0.0, 0.0), new Vector3( this.Props.Width, 0.0, 0.0));
+   				interSol.TextureMatrixInverted = new Matrix34( new Vector3( 0.0, 0.0, 0.0), new Vector3( this.Props.Width, 0.0, 0.0), true);
                 interSol.SetMaterialID(this.Props.Materials[this.Props.Materials.Count - 1].VisuMaterialIndex);
                 // Clip every other solid
                 Solid clipper = new Solid(solids[0]);
@@ -923,7 +923,7 @@ namespace Brivelin.CyAEC.Elements
             cornerPoints.Add(new Vector2(cornerPoints[0].x, cornerPoints[2].y));
 
             Poly2 chimneyFoot = new Poly2(cornerPoints);
-            foreach(Brivelin.CyAEC.Elements.Roof.BaseRoof roof in AECManager.GetEnvironment(this.Document).GetObjects( Brivelin.CyAEC.Model.ObjectSearchScope.Document, null, typeof(Brivelin.CyAEC.Elements.Roof.BaseRoof), 
+            foreach(Brivelin.CyAEC.Elements.BaseRoof roof in AECManager.GetEnvironment(this.Document).GetObjects( Brivelin.CyAEC.Model.ObjectSearchScope.Document, null, typeof(Brivelin.CyAEC.Elements.BaseRoof), 
                  true))
             {
                 Poly3List roofPolygons = roof.GetRoofPolygons(Brivelin.CyAEC.Elements.Roof.RoofLayerType.RoofConstructionBottom, true);

@@ -1050,7 +1050,7 @@ namespace Brivelin.CyAEC.Elements
 			solidObject = SceneManager.CreateGroupNode();
 			solidObject.GUID = ObjectGuid;
 
-			foreach ( ISolid vSolid in solids )
+			foreach ( Solid vSolid in solids )
 			{
 				ISceneNode entityNode = vSolid.VisualizationObject( VisualizationMaterials );
 				solidObject.AddChild( entityNode );

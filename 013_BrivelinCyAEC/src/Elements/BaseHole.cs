@@ -479,7 +479,7 @@ namespace Brivelin.CyAEC.Elements
 									OnParentChanged();
 									ConstructSolidGeometry();
 									Document.ViewManInsert( this, false );
-									FireBaseObjectModifiedEvent( BaseObjectEventDescription.Modified );
+									FireBaseObjectModifiedEvent( BaseObjectEventDescription.Modified, null );
 								}
 								finally
 								{

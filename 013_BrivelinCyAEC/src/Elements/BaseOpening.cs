@@ -166,7 +166,7 @@ namespace Brivelin.CyAEC.Elements
 		/// </summary>
 		/// <returns>String, describing the object</returns>
 		public override string ItemDescription { get { 
-													Unit unitLen = Application.Settings.Unit.Units[(int) CyCore.Units.QuantityType.Length];
+													Unit unitLen = Application.Settings.Unit.Units[(int)CyUtil.UnitType.Length];
 													if(unitLen != null)
 													{
 														return string.Format(AECStrings.CY_OPENINGS_ITEMDESCRIPTION_FORMAT , base.ItemDescription , unitLen.FormatValue(this.Width , false) , unitLen.FormatValue(this.Height , false));
@@ -524,7 +524,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			if(this.contours != null && this.elementContour != null)
 			{
-				throw new CyUtil.BaseInvalidOperationException(CyAEC.Strings.CY_GENERALERROR_SHOULDNEVERHAPPEN);
+				throw new CyUtil.BaseInvalidOperationException(CyAEC.ResourceHelper.GetString("CY_GENERALERROR_SHOULDNEVERHAPPEN"));
 			}
 			if(this.elementContour != null || this.contours != null && this.contours.Count >= 1)
 			{
@@ -773,7 +773,7 @@ namespace Brivelin.CyAEC.Elements
 		/// <returns>true if a task was added</returns>
 		public bool AddCustomTasks(CustomTaskList customTasks)
 		{
-			if(customTasks == null) throw new BaseArgumentNullException(CyCore.Strings.CY_BASEOBJECT_CUSTOMTASKNULL);
+			if(customTasks == null) throw new BaseArgumentNullException(CyAEC.ResourceHelper.GetString("CY_BASEOBJECT_CUSTOMTASKNULL"));
 			if(!(this is BaseRoofWindow))
 			{
 				customTasks.Add(new CustomTask(ResourceHelper.GetString(AECStrings.CY_OPENING_CUSTOMTASK_NAME_INVERTNORMAL) , new EventHandler(this.InvertNormal) , System.Windows.Forms.Shortcut.None));
@@ -811,12 +811,12 @@ namespace Brivelin.CyAEC.Elements
 		public string GetAutoText(int childTextIndex)
 		{
 			bool sillLevel = true;
-			OpeningRepresentationProperties repProps = this.objectProps.GetTypedObject(typeof(OpeningRepresentationProperties) , true) as OpeningRepresentationProperties;
+			OpeningRepresentationProperties repProps = this.objectProps.GetTypedObject(typeof(OpeningRepresentationProperties)) as OpeningRepresentationProperties;
 			if(repProps != null)
 			{
 				sillLevel = repProps.ShowSillTextDimension;
 			}
-			Unit lengthUnit = Application.Settings.Unit.Units[(int)CyCore.Units.QuantityType.Length];
+			Unit lengthUnit = Application.Settings.Unit.Units[(int)CyUtil.UnitType.Length];
 			if(lengthUnit != null)
 			{
 				return lengthUnit.FormatValue(this.Level , sillLevel);
@@ -1172,7 +1172,7 @@ namespace Brivelin.CyAEC.Elements
 					Solid upperSolid = new Solid();
 					Poly2 ssPoly2 = (Poly2) efPoly2.Clone();
 					Poly2 efPoly2CC = (Poly2) efPoly2.Clone();
-					double localCCWRoofSlope = CyMath.Constants.kPi_Quarter;
+					double localCCWRoofSlope = CyMath.Constants.kPi / 4;
 					if(roofWindow.ParentRoofCrease != null)
 					{
 						localCCWRoofSlope = roofWindow.ParentRoofCrease.Pitch;

@@ -85,7 +85,7 @@ namespace Brivelin.CyAEC.Elements
             // project polygon to xy
             Poly2 roofPoly = inputPolygon.Flatten(Util.AxisType.Z);
             // For GarmeZo add polygon counter clockwise (als negative Winding)
-            if (roofPoly.Winding == Poly2.WindingType.Clockwise)
+            if (roofPoly.Winding == Util.WindingRule.Clockwise)
                 roofPoly.Points.Reverse();
 
             // neue Props mit Poly3 belegen

@@ -508,7 +508,7 @@ namespace Brivelin.CyAEC.Elements
 			BaseOpeningElementContour elementContourCopy = (BaseOpeningElementContour)elementContour.Clone();
 			elementContourCopy.ScaleTo(this.Width, this.Height);
 			Poly2 p = elementContourCopy.GetPolygon();
-			p.Winding = Util.WindingRule.Undefined;
+			p.Winding = Util.WindingRule.None;
 			// The contour is scaled to the current size, turned by the normal rotation, raised
 			// into the XZ plane and tilted to the roof slope. Each step works on a copy so the
 			// stored contour keeps its original size.

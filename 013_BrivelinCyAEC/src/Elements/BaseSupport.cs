@@ -693,7 +693,7 @@ namespace Brivelin.CyAEC.Elements
               // Each edge of the discretized ellipse becomes one vertical quad of the given
               // Height. The top points are added in reverse so that the outline runs around the
               // face.
-              ILine3Enumerator allLinesEnum = discEllipseLp.GetEdges().GetEnumerator();
+              System.Collections.Generic.IEnumerator<Line3> allLinesEnum = discEllipseLp.GetEdges().GetEnumerator();
               while (allLinesEnum.MoveNext() == true)
               {
                 Line3 edge = allLinesEnum.Current;

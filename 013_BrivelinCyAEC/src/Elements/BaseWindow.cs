@@ -180,7 +180,7 @@ namespace Brivelin.CyAEC.Elements
 					case DialogChangeReason.DefaultsLoading:
 						// Defaults can load before the insertion parent is set, so the object file
 						// is not reloaded here.
-						UpdateWindow(false,eventArgs.EventArgs.UpdateLevel >= DataUpdateLevel.Geometry,false);
+						UpdateWindow(false,eventArgs.EventArgs.UpdateLevel >= Brivelin.CyGUI.Base.CyDialogChangeEventArgs.UpdateLevelMedium,false);
 						break;
 					// load object etc
 					case DialogChangeReason.Ok:
@@ -537,7 +537,7 @@ namespace Brivelin.CyAEC.Elements
 					{
 						// Unlocking lets these materials be disposed together with the old scene
 						// node. When they will be reassigned to the new node, they stay locked.
-						foreach(Material mat in loadedMaterials)
+						foreach(IMaterial mat in loadedMaterials)
 							mat.LockDispose = false;
 					}
 					
@@ -589,7 +589,7 @@ namespace Brivelin.CyAEC.Elements
 					// hence we clone the list of the winProps and replace its materials with its
 					// visualizationMaterials, thus getting the union of the property-materials and the loaded ones without double
 					// inclusion of materials
-					foreach(Material mat in visualizationMaterials)
+					foreach(IMaterial mat in visualizationMaterials)
 					{
 						if(winProps.Materials.ContainsVisuMaterial(mat) == false)
 						{
@@ -881,7 +881,7 @@ namespace Brivelin.CyAEC.Elements
 			solidObject.GUID = ObjectGuid;
 
 			// all solids
-			foreach(CompositeSolid solid in solids)
+			foreach(Brivelin.CySolid.Solid solid in solids)
 			{
 				ISceneNode solidNode = solid.VisualizationObject(VisualizationMaterials);
 				solidObject.AddChild(solidNode);

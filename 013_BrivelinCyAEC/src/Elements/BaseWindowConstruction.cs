@@ -209,12 +209,12 @@ namespace Brivelin.CyAEC.Elements{ using A = Brivelin.CyAEC;
                case CG.Base.DialogChangeReason.Subtype_Changed:
                   // A subtype change rebuilds solids only when the compare level reaches
                   // HolesNeedRebuild; the construction file is never reloaded here.
-                  UpdateWindowConstruction(false, eventArgs.EventArgs.UpdateLevel >= C.CompareLevels.HolesNeedRebuild);
+                  UpdateWindowConstruction(false, eventArgs.EventArgs.UpdateLevel >= Brivelin.CyGUI.Base.CyDialogChangeEventArgs.UpdateLevelMedium);
                   break;
                case CG.Base.DialogChangeReason.File_Changed:
                   // A file change always rebuilds the solids and reloads the construction file
                   // only from NeedUpdate upwards.
-                  UpdateWindowConstruction(eventArgs.EventArgs.UpdateLevel >= C.CompareLevels.NeedUpdate, true);
+                  UpdateWindowConstruction(eventArgs.EventArgs.UpdateLevel >= Brivelin.CyGUI.Base.CyDialogChangeEventArgs.UpdateLevelLow, true);
                   break;
                case CG.Base.DialogChangeReason.Representation_Changed:
                   // Representation and property changes only refresh materials on the existing

@@ -155,7 +155,7 @@ namespace Brivelin.CyAEC.Elements{ using A = Brivelin.CyAEC;
 			if (this.Solids == null || this.Solids.Count == 0)
 				return false;
 
-			foreach (CMG3D.Poly3 poly in this.Solids[0].FacesPolys())
+			foreach (CMG3D.Poly3Ex poly in this.Solids[0].FacesPolys())
 			{
 				CM.Plane poolyPlane = poly.GetPolygonPlane();
 				// A face is counted as a roof cut when its normal points up but not straight up;

@@ -335,6 +335,18 @@ namespace Brivelin.CyAEC.Materials
 			}
 		} // UpdateVisuMaterials(SceneManager.MaterialList)
 
+		/// <summary>
+		/// Points the visual material at the entry of the given list at its index (the list of
+		/// an element copied with its materials).
+		/// </summary>
+		public void RestoreVisuMaterialReferences(MaterialList visuMaterials)
+		{
+			if (visuMaterials == null || visuMaterialIndex < 0 || visuMaterialIndex >= visuMaterials.Count || visuMaterials[visuMaterialIndex] == null)
+				return;
+			visuMaterial = visuMaterials[visuMaterialIndex];
+			visuMaterial.LockDispose = true;
+		}
+
 		public void ResetVisuMaterialIndex()
 		{
 			visuMaterialIndex = -1;

@@ -118,6 +118,12 @@ namespace Brivelin.CyAEC.Model
             return aProps;
         }
 
+        /// <summary>The default name (the name another version's callers give InitApartmentPropertiesValues).</summary>
+        internal void SetDefaultName()
+        {
+            InitApartmentPropertiesValues();
+        }
+
         internal void InitApartmentPropertiesValues()
         {
             BBuilding parentBuilding = Parent as BBuilding;

@@ -769,6 +769,12 @@ namespace Brivelin.CyAEC.Model
             return newcontour;
         }
 
+        /// <summary>The room's floor (the name another version's callers give OnNewRoomSet).</summary>
+        internal void ConstructRoomFloor(BFoil foil, bool adjustContour, WallSegmentList segList)
+        {
+            OnNewRoomSet(foil, adjustContour, segList);
+        }
+
         /// <summary>
         /// Creates a new floor from the current contour and makes it the dialog fellow. With
         /// adjustContour, the floor is also fitted to the openings of segList.
@@ -968,7 +974,7 @@ namespace Brivelin.CyAEC.Model
         /// </summary>
         internal void AfterSetSegments(WallSegmentList segments)
         {
-            if (segments == null) throw new BaseArgumentNullException(strRoomIsNoClosedShape);
+            if (segments == null) throw new BaseArgumentNullException(AECGuiPrj.strRoomIsNoClosedShape);
             foreach (var seg in segments)
             {
                 seg.Reference = this;
@@ -2290,7 +2296,7 @@ namespace Brivelin.CyAEC.Model
                         // Net-area split plane. For example, an elevation of 3.20 with the 1.5
                         // default puts the plane at 4.70.
                         Plane sp = new Plane(Vector3.unitZ, elevation + SplitHeightDIN277);
-                        var solidsSplit = polyVolume.Split(sp, lowerSolid, upperSolid, -1);
+                        polyVolume.Split(sp, lowerSolid, upperSolid, -1);
 
                         var upperHorzFaces = upperSolid.GetFacesPolysPlaneSpecific(sp);
                         for (int i = 0; i < upperHorzFaces.Count; i++)
@@ -2323,7 +2329,7 @@ namespace Brivelin.CyAEC.Model
                         // of 3.20 puts the planes at 4.20 and 5.20. Faces at the first plane count
                         // 0.5 and faces at the second count 1.
                         Plane sp1 = new Plane(Vector3.unitZ, elevation + 1);
-                        var solidsSplit1 = polyVolume.Split(sp1, lowerSolid100, upperSolid50, -1);
+                        polyVolume.Split(sp1, lowerSolid100, upperSolid50, -1);
 
                         // Die 50 % im oberen Abschnitt
                         var horzFaces50 = upperSolid50.GetFacesPolysPlaneSpecific(sp1);
@@ -2337,7 +2343,7 @@ namespace Brivelin.CyAEC.Model
                         var upperSolid100 = new Solid();
                         Plane sp2 = new Plane(Vector3.unitZ, elevation + 2);
                         // The second split runs on the part below the first plane.
-                        var solidsSplit2 = lowerSolid100.Split(sp2, lowerSolid, upperSolid100, -1);
+                        lowerSolid100.Split(sp2, lowerSolid, upperSolid100, -1);
 
                         // Die 100 % im oberen Hoehenabschnitt
                         var horzFaces100 = upperSolid100.GetFacesPolysPlaneSpecific(sp2);

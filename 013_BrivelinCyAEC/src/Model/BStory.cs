@@ -2624,18 +2624,18 @@ namespace Brivelin.CyAEC.Model
 					} 
 					else
 					{
-					   roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.roomTextModel);
+					   roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.RoomTextProperties);
 					}
 					deletedRoomTexts.RemoveAt(0);
 				}
 				else
 				{
-					roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.roomTextModel);
+					roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.RoomTextProperties);
 				}
 			}
 			else
 			{
-				roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.roomTextModel);
+				roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.RoomTextProperties);
 			}
 
 			//Create a new Floor for every Room otherwise 
@@ -4371,7 +4371,7 @@ namespace Brivelin.CyAEC.Model
 			Poly2Ex result;
 			if (wallContours.ContourCount > 0)
 			{
-				result = Poly2Clipper.Clip (Poly2Clipper.OperationType.Union, new Poly2Ex (outline), wallContours);
+				result = new Poly2Ex (Poly2Clipper.Clip (Poly2Clipper.OperationType.Union, new Poly2Ex (outline), wallContours));
 			}
 			else
 			{
@@ -4505,7 +4505,7 @@ namespace Brivelin.CyAEC.Model
 						contour.Winding = result.Contours[0].Winding;
 					}
 
-					result = Poly2Clipper.Clip (Poly2Clipper.OperationType.Union, result, wallContours);
+					result = new Poly2Ex (Poly2Clipper.Clip (Poly2Clipper.OperationType.Union, result, wallContours));
 				}
 			}
 

@@ -132,10 +132,10 @@ namespace Brivelin.CyAEC.Model
 
 			//  DIN277 split heights
 			this.lDin277SpitHeight.Text = string.Format(ResourceHelper.GetString("$DIN277.SPLIT.HEIGHT"), 
-				BRoom.SplitHeightDIN277.ToString(CyDoubleFormatter.UnitWithPrecisionFormat, Application.CurrentCulture));
+				BRoom.SplitHeightDIN277.ToString("0.00", Application.CurrentCulture));
 
 			this.lUpperArea.Text = string.Format(ResourceHelper.GetString("$LABELDATA.ROOM.ContributedArea"), 
-				BRoom.SplitHeightDIN277.ToString(CyDoubleFormatter.UnitWithPrecisionFormat, Application.CurrentCulture));
+				BRoom.SplitHeightDIN277.ToString("0.00", Application.CurrentCulture));
 
 			RoomAreaProperties props = Data as RoomAreaProperties;
 			BRoom room = null;

@@ -71,13 +71,31 @@ namespace Brivelin.CyAEC.Model
 			Selection
 		}
 
+		/// <summary>
+		/// Fills the types to transfer for the transfer type: for All every element type of the
+		/// AEC library, for None none; a selection keeps the list the user built.
+		/// </summary>
+		private void UpdateObjectTransferList()
+		{
+			if (objectTransfer == ObjectTransferType.Selection)
+				return;
+			objectTransferList.Clear();
+			if (objectTransfer != ObjectTransferType.All)
+				return;
+			foreach (System.Type type in typeof(Brivelin.CyAEC.Elements.AECElement).Assembly.GetTypes())
+			{
+				if (!type.IsAbstract && typeof(Brivelin.CyAEC.Elements.AECElement).IsAssignableFrom(type))
+					objectTransferList.Add(type);
+			}
+		}
+
 		#endregion class members
 		#region constructors
 
 		/// <summary>
 		/// Constructs an instance of the <see cref="StoryTransferProperties"/> class.
 		/// </summary>
-		public StoryTransferProperties() : base(typeof(BBuilding))
+		public StoryTransferProperties() : base(typeof(BBuilding), 0)
 		{
 			// Without a source story, the foil list starts empty.
 			storyProps = new StoryProperties();
@@ -88,7 +106,7 @@ namespace Brivelin.CyAEC.Model
 		/// Constructs an instance of the <see cref="StoryTransferProperties"/> class.
 		/// </summary>
 		/// <param name="story">Story to transfer from.</param>
-		public StoryTransferProperties(BStory story) : base(typeof(BBuilding))
+		public StoryTransferProperties(BStory story) : base(typeof(BBuilding), 0)
 		{
 			this.sourceStory = story;
 			// The new story's properties start as a clone of the source story's properties, so

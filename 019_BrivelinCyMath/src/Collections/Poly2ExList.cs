@@ -20,6 +20,18 @@ namespace Brivelin.CyMath.Collections
         }
 
         /// <summary>
+        /// The convex hull of all points of all contours.
+        /// </summary>
+        public Poly2 ConvexHull()
+        {
+            Vector2List points = new Vector2List();
+            foreach (Poly2Ex polyEx in this)
+                foreach (Poly2 contour in polyEx.Contours)
+                    foreach (Vector2 v in contour.Points) points.Add(v);
+            return Poly2.ConvexHull(points);
+        }
+
+        /// <summary>
         /// Adds the item at the end and returns its index.
         /// </summary>
         public new int Add(Poly2Ex item)

@@ -13,6 +13,7 @@ namespace Brivelin.CyMath.Geo2D
         Pointed,
         // names of other versions the 013 files use: same-meaning values, the rest added at the end.
         Flat,
-        Halfcircle
+        Halfcircle,
+        InvertedPointArch
     }
 }

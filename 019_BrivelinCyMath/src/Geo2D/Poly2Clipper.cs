@@ -54,6 +54,14 @@ namespace Brivelin.CyMath.Geo2D
             return Clip(type, ToPaths(subject), ToPaths(clip));
         }
 
+        /// <summary>
+        /// The union of the polygons: overlapping ones become one outline.
+        /// </summary>
+        public static Poly2List UnifyPolygons(Poly2List polygons)
+        {
+            return Clip(OperationType.Union, ToPaths(polygons), new PathsD());
+        }
+
         private static Poly2List Clip(OperationType type, PathsD subject, PathsD clip)
         {
             PathsD solution = Clipper.BooleanOp(ToClipType(type), subject, clip, FillRule.NonZero, Precision);

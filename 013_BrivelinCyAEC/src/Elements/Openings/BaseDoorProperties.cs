@@ -487,7 +487,7 @@ namespace Brivelin.CyAEC.Elements.Openings
 			{
 				return String.Format(
 					ResourceHelper.GetString("strDefaultObjectFile"),
-					ResourceManager.PackageAlias);
+					ResourceHelper.GetString("PackageAlias"));
 			}
 		}
 

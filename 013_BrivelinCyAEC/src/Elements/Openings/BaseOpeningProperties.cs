@@ -89,7 +89,7 @@ namespace Brivelin.CyAEC.Elements.Openings
             BaseOpeningProperties baseOpeningProperties = destination as BaseOpeningProperties;
 
             if (baseOpeningProperties == null)
-                throw new BaseArgumentException(CyAEC.strResDialogPropsTypeMismatch, "destination");
+                throw new BaseArgumentException(ResourceHelper.GetString("strResDialogPropsTypeMismatch"), "destination");
 
             CopyValuesToBaseOpeningProperties(baseOpeningProperties);
         }

@@ -425,8 +425,8 @@ namespace Brivelin.CyAEC.Elements.Openings
 			foreach (Vector2 pnt in polygon.Points)
 			{
 				int ix = pointListBox.Items.Add(string.Format("[{0}/{1}]", 
-					pnt.x.ToString(Config.Default1), 
-					pnt.y.ToString(Config.Default1)));
+					pnt.x.ToString("0.###"), 
+					pnt.y.ToString("0.###")));
 			}
 		}
 
@@ -591,7 +591,7 @@ namespace Brivelin.CyAEC.Elements.Openings
 			thicknessGroupBox.SuspendLayout();
 			depthCorrectionEditor.BeginInit();
 			elementThicknessEditor.BeginInit();
-			previewSketch.BeginInit();
+			((System.ComponentModel.ISupportInitialize)previewSketch).BeginInit();
 			optionsGroupBox.SuspendLayout();
 			elementTypeGroupBox.SuspendLayout();
 			this.SuspendLayout();
@@ -754,7 +754,7 @@ namespace Brivelin.CyAEC.Elements.Openings
 			thicknessGroupBox.PerformLayout();
 			depthCorrectionEditor.EndInit();
 			elementThicknessEditor.EndInit();
-			previewSketch.EndInit();
+			((System.ComponentModel.ISupportInitialize)previewSketch).EndInit();
 			optionsGroupBox.ResumeLayout(false);
 			elementTypeGroupBox.ResumeLayout(false);
 			this.ResumeLayout(false);

@@ -844,7 +844,7 @@ namespace Brivelin.CyAEC.Elements.Openings
                 // The profile is turned half a turn about Z so it points outward from the wall. It
                 // is then moved to half the wall depth less the rabbet depth.
                 profilePoly.Rotate(Vector3.zeroVector, Vector3.unitZ, Constants.PI);
-                outsideSolid.Sweep(profilePoly, openingPoly23, outsideMatID, outsideMatID, outsideMatID);
+                outsideSolid.Sweep(profilePoly, openingPoly23, outsideMatID, outsideMatID, outsideMatID, outsideMatID);
                 outsideSolid.Translate(0.0, (0.5 * opening.ParentDepth) - openingProps.RabbetDepth, 0.0);
             }
 
@@ -879,7 +879,7 @@ namespace Brivelin.CyAEC.Elements.Openings
 
                 profilePoly.Rotate(Vector3.zeroVector, Vector3.unitZ, Constants.PI);
 
-                insideSolid.Sweep(profilePoly, openingPoly3, insideMatID, insideMatID, insideMatID );
+                insideSolid.Sweep(profilePoly, openingPoly3, insideMatID, insideMatID, insideMatID, insideMatID );
                 // The inside solid is placed at half the wall depth, less the rabbet depth,
                 // element thickness, niche depth and inside extend depth, so it sits on the room
                 // side of the frame.
@@ -999,7 +999,7 @@ namespace Brivelin.CyAEC.Elements.Openings
             Solid mitreSolid = new Solid();
             Solid restSolid = new Solid();
 
-            s.Split(b, mitreSolid, restSolid);
+            s.Split(b, mitreSolid, restSolid, -1);
             s.Dispose();
             mitreSolid.Dispose();
 

@@ -129,13 +129,13 @@ namespace Brivelin.CyAEC.Elements.Terrain
 
     public override object CloneUndo() => new BaseTerrain(this);
 
-    public override string GetTypeName(TypeNameCase nameCase) => nameCase == TypeNameCase.Undo ? ResourceHelper.GetString(StringId.Terrain) : base.GetTypeName(nameCase);
+    public override string GetTypeName(TypeNameCase nameCase) => nameCase == TypeNameCase.Undo ? ResourceHelper.GetString("Terrain") : base.GetTypeName(nameCase);
 
     public override IList PreparePageDialog(CyDialogPageArgs args)
     {
       if (args == null)
         return (IList) null;
-      ((Control) args.PageDialog).Text = ResourceHelper.GetString(StringId.Terrain);
+      ((Control) args.PageDialog).Text = ResourceHelper.GetString("Terrain");
       IList list = this.AddDialogPages(args);
       // This handling mode is set after the pages are added, so it applies to the pages just
       // created.
@@ -725,7 +725,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
       {
         if (e.Document.FoilShell == null)
         {
-          foil = new BFoilShell(e.Document, new WorkingPlane(ResourceHelper.GetString(StringId.Site)));
+          foil = new BFoilShell(e.Document, new WorkingPlane(ResourceHelper.GetString("Site")));
           e.Document.AddFoil(foil, true);
         }
         ((BGroup) this.Foil).RemoveBaseObject(this);

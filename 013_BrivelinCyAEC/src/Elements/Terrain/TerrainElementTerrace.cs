@@ -199,7 +199,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			Poly3 poly		= props.Poly;
 			// Reverses a clone, never the stored outline, so the user's point order in the
 			// properties stays unchanged.
-			if (poly.Winding == RotationOrientation.CounterClockWise)
+			if (poly.Winding == Util.WindingRule.CounterClockwise)
 			{
 				poly								= (Poly3) poly.Clone();
 				poly.Revert();

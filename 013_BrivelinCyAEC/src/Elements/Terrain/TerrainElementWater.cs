@@ -182,7 +182,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		public override string GetTypeName( TypeNameCase nameCase )
 		{
 			if( nameCase == TypeNameCase.Title )
-				return ResourceHelper.GetString( ResourceTable.Ids.TerrainElementWater );
+				return ResourceHelper.GetString( "TerrainElementWater" );
 
 			return base.GetTypeName( nameCase );
 		}
@@ -192,7 +192,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			// Without arguments there is no dialog to prepare, so null is returned.
 			if( args == null ) return null;
 
-			args.PageDialog.Text = ResourceHelper.GetString( ResourceTable.Ids.EditKindOfBody );
+			args.PageDialog.Text = ResourceHelper.GetString( "EditKindOfBody" );
 
 			// Prepare internal page
 			IList internalPages = AddDialogPages( args );
@@ -236,7 +236,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 				// A clockwise lake outline is turned counter-clockwise, so outerPoly always has
 				// one winding. The clone is reversed rather than properties.Poly, so the stored
 				// outline keeps its point order.
-				if( poly3.Winding == CompassOrientation.CW ) 
+				if( poly3.Winding == Util.WindingRule.Clockwise ) 
 				{ 
 					// Reverting without this clone would flip the user's polygon inside the
 					// properties and change what is saved and edited.

@@ -39,7 +39,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		/// The defaults here give 13 segments, while ReadDefaults falls back to 12 when the option
 		/// is missing.
 		/// </summary>
-		public TerrainFormDrainProperties() : base(typeof(TerrainFormDrain),DrawingFlags.None)
+		public TerrainFormDrainProperties() : base(typeof(TerrainFormDrain), 0)
 		{
 			this.height=1.0;
 			this.line=new Line2(-2.5, 0.0, 2.5, 0.0);

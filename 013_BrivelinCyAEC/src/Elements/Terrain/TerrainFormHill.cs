@@ -240,8 +240,8 @@ namespace Brivelin.CyAEC.Elements.Terrain
 				int baseIndex = this.visualizationObject.AddChild(Brivelin.MeltaBex.Public.SceneManager.CreateGeometryNode());		
 				
 				// assign some materials
-				this.visualizationObject.GetChild(0).Material = Brivelin.MeltaBex.Public.SceneManager.LoadMaterial(CyAEC.AECConstants.MatControlPointSurface);
-				this.visualizationObject.GetChild(1).Material = Brivelin.MeltaBex.Public.SceneManager.LoadMaterial(CyAEC.AECConstants.MatSurface);
+				this.visualizationObject.GetChild(0).Material = Brivelin.MeltaBex.Public.SceneManager.LoadMaterial(CyAEC.AecConstants.MatControlPointSurface);
+				this.visualizationObject.GetChild(1).Material = Brivelin.MeltaBex.Public.SceneManager.LoadMaterial(CyAEC.AecConstants.MatSurface);
 			}
 			Brivelin.MeltaBex.Public.IGeometryNode geometry = this.visualizationObject.GetChild(0) as Brivelin.MeltaBex.Public.IGeometryNode;
 			Brivelin.MeltaBex.Public.IGeometryNode baseGeometry = this.visualizationObject.GetChild(1) as Brivelin.MeltaBex.Public.IGeometryNode;

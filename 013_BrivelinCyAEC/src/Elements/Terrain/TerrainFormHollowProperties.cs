@@ -147,7 +147,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             TerrainFormHollowProperties destProps = destination as TerrainFormHollowProperties;
             if (destProps == null)
             {
-                throw new BaseArgumentException(SR.GetString(SS.NoType), "destination");
+                throw new BaseArgumentException(ResourceHelper.GetString("NoType"), "destination");
             }
 
             base.CopyValuesTo(destination);

@@ -243,7 +243,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 
             // The top surface is triangulated from the height points themselves, so a null
             // heightPoints cannot produce a preview.
-            IVertexTriangle3Enumerator i = TerrainMath.DelauneyTriangulate(heightPoints).GetEnumerator();
+            System.Collections.Generic.IEnumerator<VertexTriangle3> i = TerrainMath.DelauneyTriangulate(heightPoints).GetEnumerator();
             try
             {
 

@@ -20,6 +20,18 @@ namespace Brivelin.MeltaBex
 			return Tesselate(new Poly3Ex(poly));
 		}
 
+		/// <summary>The triangles of a plan polygon (tesselated at z = 0).</summary>
+		public static Triangle2List Tesselate(Brivelin.CyMath.Geo2D.Poly2 poly)
+		{
+			Triangle3List tris = Tesselate(new Poly3(poly, 0));
+			if (tris == null)
+				return null;
+			Triangle2List result = new Triangle2List();
+			foreach (Triangle3 t in tris)
+				result.Add(new Brivelin.CyMath.Geo2D.Triangle2(new Vector2(t.p1.x, t.p1.y), new Vector2(t.p2.x, t.p2.y), new Vector2(t.p3.x, t.p3.y)));
+			return result;
+		}
+
 		public static Triangle3List Tesselate(Poly3Ex poly)
 		{
 			VertexArray vertices = new VertexArray();

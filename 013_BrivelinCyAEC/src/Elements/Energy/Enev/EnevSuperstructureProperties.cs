@@ -770,7 +770,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
                     myNewSection.Percentage = 100;
                     //Add Layers
                     int iCount = 0;
-                    foreach (Brivelin.CyAEC.Elements.Layer.BaseLayer layer in src.Layers)
+                    foreach (Brivelin.CyAEC.Elements.BaseLayer layer in src.Layers)
                     {
                         EnevSuperLayer myNewSuperLayer = new EnevSuperLayer();
 

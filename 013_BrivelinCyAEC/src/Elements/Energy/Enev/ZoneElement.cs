@@ -735,7 +735,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
                         fillProp = new FillProperties(FillStyle.Solid, definitionColor);
                         lineProps.Width = 3f;
 
-                        viewMan.InsertPoly3Ex(this, new Poly3Ex(roomPoly), lineProps, fillProp, V2DObjectBehaviorFlags.All);
+                        viewMan.InsertPoly3Ex(this, new Poly3Ex(roomPoly, 0.0), lineProps, fillProp, V2DObjectBehaviorFlags.All);
                     }
 
                 }

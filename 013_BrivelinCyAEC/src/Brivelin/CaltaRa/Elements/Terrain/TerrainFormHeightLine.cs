@@ -37,7 +37,7 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 		/// Takes ownership of the passed properties without cloning, so the caller must not reuse
 		/// that instance for another element.
 		/// </summary>
-		internal TerrainFormHeightLine(TerrainFormHeightLineProperties L):base(null) {
+		internal TerrainFormHeightLine(TerrainFormHeightLineProperties L):base((Document)null) {
 			int LId = this.objectProps.Add(L);
 		}
 
@@ -245,10 +245,10 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 	/// </summary>
 	[Serializable]
 	public class TerrainFormHeightLineProperties : AECProperties, ICyDialogPageProvider, ICyDialogDefaultsProvider {
-		public TerrainFormHeightLineProperties(Vector3List newPoints) : base(typeof(TerrainFormHeightLine)) {
+		public TerrainFormHeightLineProperties(Vector3List newPoints) : base(typeof(TerrainFormHeightLine), 0) {
 			// The points are cloned, so later changes to the caller's list do not reach this
 			// object.
-			points = (Vector3List)newPoints.Clone();
+			points = newPoints.Copy();
 			segments = 10;
 			lineProps = new LineProperties(LineProperties.Default);
 		}
@@ -261,7 +261,7 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 		public TerrainFormHeightLineProperties(TerrainFormHeightLineProperties source) : base(source) {
 			if (source == null)
 				throw new BaseArgumentNullException(A.PP.L(4575)/*source*/, A.PP.L(48648)/*SceneLinePropertiesProperties.Clone()*/);
-			this.points = (Vector3List)source.points.Clone();
+			this.points = source.points.Copy();
 			this.segments = source.segments;
 			this.lineProps = new LineProperties(source.lineProps);
 		}
@@ -288,7 +288,7 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 			base.CopyValuesTo(destination);
 			// The points are copied as a new list; the line style is copied into the destination's
 			// existing instance rather than replacing it.
-			destLine.points = (Vector3List)points.Clone();
+			destLine.points = points.Copy();
 			destLine.segments = segments;
 			lineProps.CopyValuesTo(destLine.lineProps);
 		}

@@ -117,7 +117,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             // back along the other without crossing.
             plist1.Closed=true;
             // The result is never clockwise, whatever the direction of the path.
-            if(plist1.Winding==Poly2.WindingType.CW)
+            if(plist1.Winding==Util.WindingRule.Clockwise)
             {
                 plist1.Revert();
             }
@@ -269,7 +269,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             int l=points.Count;
             // Works on a sorted copy so the caller's list keeps its order; vertices in the result
             // come from this copy.
-            Vertex3List arr=(Vertex3List)points.Clone();
+            Vertex3List arr=points.Copy();
             arr.Sort();
             int r;
             // Three slots after the l input points hold the super-triangle corners at indices l,
