@@ -110,7 +110,7 @@ namespace Brivelin.CyAEC
                     BaseObjectCollList refObjects = new BaseObjectCollList();
                     refObjects.Add(chim);
                     BaseObjectCollList objects = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true);
-                    BaseObjectCollList list4 = GetObjCollFromDocument(environment, ObjectSearchScope.Document, null, true);
+                    BaseObjectCollList list4 = GetBearers(environment, ObjectSearchScope.Document, null, true);
                     BaseObjectCollList ceilingList = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseFloor));
                     BaseObjectCollList chims = new BaseObjectCollList();
                     // The rooms touched by the chimney are gathered first. Steps that follow rely
@@ -145,7 +145,7 @@ namespace Brivelin.CyAEC
                         }
                         catch (Exception exception)
                         {
-                            Logging.Log(null, Local._PP.L(0x80c), exception, LoggingType.Debug);
+                            Logging.Log(null, A.PP.L(0x80c), exception, LoggingType.Debug);
                             // When rebuilding fails, the cladding is skipped. It is neither
                             // clipped nor reinserted into the view.
                             continue;
@@ -222,8 +222,8 @@ namespace Brivelin.CyAEC
                     // The chimney being edited is removed from the list of other chimneys, so it
                     // is not used as a clipping solid for itself.
                     solidsToClipAgainst.Remove(chim);
-                    BaseObjectCollList roomsClippedByRoofs = GetObjCollFromDocument(environment, ObjectSearchScope.Document, null, true);
-                    BaseObjectCollList upstandBeams = GetObjCollFromDocument(environment, ObjectSearchScope.Document, null, WallType.UpstandBeam);
+                    BaseObjectCollList roomsClippedByRoofs = GetBearers(environment, ObjectSearchScope.Document, null, true);
+                    BaseObjectCollList upstandBeams = GetBearers(environment, ObjectSearchScope.Document, null, WallType.UpstandBeam);
                     BaseObjectCollList list5 = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseSupport));
                     BaseObjectCollList list6 = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true);
                     BaseObjectCollList list7 = environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoofWindow));
@@ -291,7 +291,7 @@ namespace Brivelin.CyAEC
                                 // would never intersect a roof.
                                 if (room.VolumeSolid.IsEmpty)
                                 {
-                                    room.AddVolumeSolid();
+                                    room.CreateDependentObjects();
                                 }
                                 if (!room.VolumeSolid.Intersectioned((Solid) solid.Clone()).IsEmpty)
                                 {
@@ -374,7 +374,7 @@ namespace Brivelin.CyAEC
                         // The volume solid is rebuilt before clipping when take-offs are adjusted,
                         // so subtractions start from the unclipped room rather than from earlier
                         // results.
-                        room.AddVolumeSolid();
+                        room.CreateDependentObjects();
                     }
                     // Stays 0 when the room has no volume solid, so any non-zero volume afterwards
                     // counts as a change.
@@ -433,7 +433,7 @@ namespace Brivelin.CyAEC
                         }
                         catch (Exception exception)
                         {
-                            Logging.Log(null, Local._PP.L(0x7e3), exception.Message, LoggingType.Debug);
+                            Logging.Log(null, A.PP.L(0x7e3), exception.Message, LoggingType.Debug);
                         }
                     }
                     double num5 = room.VolumeSolid.Volume();
@@ -499,7 +499,7 @@ namespace Brivelin.CyAEC
                 {
                     if (room.Cladding == null)
                     {
-                        room.AddInternalCladding();
+                        room.CreateCladding();
                     }
                     // AddInternalCladding may still leave Cladding null, so the result is checked
                     // before it is listed.
@@ -510,7 +510,7 @@ namespace Brivelin.CyAEC
                 }
                 else if (room.Cladding != null)
                 {
-                    room.RemoveInternalCladding();
+                    room.RemoveCladding();
                 }
             }
             return list;
@@ -530,8 +530,8 @@ namespace Brivelin.CyAEC
             {
                 // Roof solids are computed only when the document has roofs. Otherwise both stay
                 // null and no roof solids are used.
-                solidsToClipAgainst = GetRoofSolidsCollFromDocument(environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, true);
-                roofSolids = GetRoofSolidsCollFromDocument(environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, true, true, true);
+                solidsToClipAgainst = GetRoofSolid(environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.AboveInternalCladding, true, true, true);
+                roofSolids = GetRoofSolid(environment, ObjectSearchScope.Document, Elements.Roof.eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, true, true, true);
             }
             ClipInternalCladdings(environment, internalCladdingColl, clippingCeilingsOb, externalCladdingsOb, list, chimList, solidsToClipAgainst, roofSolids);
         }

@@ -2640,14 +2640,14 @@ namespace Brivelin.CyAEC.Model
 
 			//Create a new Floor for every Room otherwise 
 			//this will conduce to errors when intersecting walls
-			room.ConstructRoomFloor (currentFoil, false, segmentList);
+			room.OnNewRoomSet (currentFoil, false, segmentList);
 			Document.Insert (room.Floor, currentFoil, Document.UndoMode.None);
 
 			AddRoom (room, CurrentFoil, Document.UndoMode.None);
 			UpdateWallSegmentsWithCurrentRoomRefs (room, segmentList);
 
 			AECManagerEventArgs args = new AECManagerEventArgs (room, null);
-			AECManager.OnAddedRoom (args);
+			AECManager.InvokeOneRoomCreated (args);
 
 			return room;
 		}
