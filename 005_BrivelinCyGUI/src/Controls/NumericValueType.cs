@@ -20,6 +20,7 @@ namespace Brivelin.CyGUI.Controls
         CustomHatchDistance,
         // names of other versions the 013 files use: same-meaning values, the rest added at the end.
         InputUnitsOnly,
+        // names of another version
         Distance = Length,
         AbsoluteLength = Length
 	}

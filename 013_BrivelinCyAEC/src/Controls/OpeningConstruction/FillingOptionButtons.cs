@@ -1,7 +1,8 @@
 namespace Brivelin.CyAEC.Controls.OpeningConstruction
 {
 	/// <summary>
-	/// The filling options of a casement's filling page, in the order of its option set.
+	/// The casement filling choices of the filling control's option set: none, or a solid filling
+	/// (gray, blue, honeycomb; each makes a solid filling).
 	/// </summary>
 	public enum FillingOptionButtons
 	{
