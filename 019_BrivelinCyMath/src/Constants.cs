@@ -16,6 +16,5 @@ namespace Brivelin.CyMath
         public const double PI_HALF = Math.PI / 2;
         public const double DEG2RAD = Math.PI / 180;
         public const double MM2M = 0.001;
-        public const double kMeasureTolerance = 1e-05;
     }
 }
