@@ -230,7 +230,7 @@ namespace Brivelin.CyAEC.Elements.InternalCladding
       {
         // for back reference
 
-        Brivelin.CyCore.IBaseObject obj = this.Parent;
+        Brivelin.CyCore.IBaseObject obj = this.Parent as Brivelin.CyCore.IBaseObject;
         if (obj != null)
         {
           if (obj is BaseInternalCladding)
@@ -247,7 +247,7 @@ namespace Brivelin.CyAEC.Elements.InternalCladding
       {
         // for back reference
 
-        Brivelin.CyCore.IBaseObject obj = this.Parent;
+        Brivelin.CyCore.IBaseObject obj = this.Parent as Brivelin.CyCore.IBaseObject;
         if (obj != null)
         {
           if (obj is BaseInternalCladding)

@@ -261,7 +261,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			Poly3 outerPoly3 = props.Poly;
 			
 			// Ensure correct winding for planar poly3
-			if ( outerPoly3.Winding == Util.WindingRule.Clockwise)
+			if ( outerPoly3.Winding == Brivelin.CyMath.Util.WindingRule.Clockwise)
 			{
 				// The properties polygon is cloned before reverting so the user's stored point
 				// order is left unchanged; only the element's copy is flipped.

@@ -245,7 +245,7 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 	/// </summary>
 	[Serializable]
 	public class TerrainFormHeightLineProperties : AECProperties, ICyDialogPageProvider, ICyDialogDefaultsProvider {
-		public TerrainFormHeightLineProperties(Vector3List newPoints) : base(typeof(TerrainFormHeightLine)) {
+		public TerrainFormHeightLineProperties(Vector3List newPoints) : base(typeof(TerrainFormHeightLine), 0) {
 			// The points are cloned, so later changes to the caller's list do not reach this
 			// object.
 			points = (Vector3List)newPoints.Clone();

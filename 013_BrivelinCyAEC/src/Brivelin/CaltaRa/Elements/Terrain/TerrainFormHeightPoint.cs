@@ -55,8 +55,8 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 					// A Graphics object for the active view is used only to measure the label
 					// text.
 					Graphics gr = (CyCore.Application.ActiveView as Form).CreateGraphics();
-					double width, height;
-					if (Brivelin.CyCore.V2D.V2DText.GetTextBoxDIN(gr, textProps.Font, value, out width, out height)) {
+					double width = 0, height = 0;
+					if (Brivelin.CyCore.V2D.V2DText.GetTextBoxDIN(gr, textProps.Font, value, ref width, ref height)) {
 						double scale = viewMan.Scale;
 						// The measured width and height are deliberately swapped here: wdt comes
 						// from height and hgt from width, both scaled to the view.
@@ -180,9 +180,9 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 	/// </summary>
 	[Serializable]
 	public class TerrainFormHeightPointProperties : AECProperties, ICyDialogPageProvider, ICyDialogDefaultsProvider {
-		public TerrainFormHeightPointProperties(Vector3 newPoint) : base(typeof(TerrainFormHeightPoint)) {
+		public TerrainFormHeightPointProperties(Vector3 newPoint) : base(typeof(TerrainFormHeightPoint), 0) {
 			point	= new Vector3(newPoint);
-			this.textProps = new TextProperties(typeof(TerrainFormHeightPoint));
+			this.textProps = new TextProperties(typeof(TerrainFormHeightPoint), 0);
 		}
 
 		private Vector3 point;
