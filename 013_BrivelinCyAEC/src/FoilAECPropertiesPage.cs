@@ -67,7 +67,7 @@ namespace Brivelin.CyAEC
                 return;
             }
 
-            InitializeControls();
+            InitializeComponent();
         }
 
 		/// <summary>
@@ -219,7 +219,7 @@ namespace Brivelin.CyAEC
         {
             base.PostInitialize ();
 
-            InitializeControls();
+            InitializeComponent();
         }
 
         #endregion

@@ -38,7 +38,7 @@ namespace Infragistics.Win.Misc
     }
 
     /// <summary>Shows a control in a drop-down below a given point or control and closes it again.</summary>
-    public class UltraPopupControlContainer : Component
+    public class UltraPopupControlContainer : Component, IPopupItem
     {
         private ToolStripDropDown dropDown;
         public UltraPopupControlContainer() { }

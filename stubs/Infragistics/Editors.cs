@@ -51,6 +51,7 @@ namespace Infragistics.Win.UltraWinEditors
     public class UltraTextEditor : TextBox, System.ComponentModel.ISupportInitialize
     {
         public UltraTextEditor() { ButtonsRight = new EditorButtonsCollection(this); }
+        public ScrollBars Scrollbars { get { return ScrollBars; } set { ScrollBars = value; } }
         public void BeginInit() { }
         public void EndInit() { }
         public event EventHandler ValueChanged;
@@ -244,6 +245,8 @@ namespace Infragistics.Win.UltraWinEditors
     public class UltraComboEditor : ComboBox, System.ComponentModel.ISupportInitialize
     {
         public UltraComboEditor() { Items = new ComboEditorItems(this); DrawMode = DrawMode.OwnerDrawFixed; }
+        /// <summary>The look of the editor; a plain combo box has one look.</summary>
+        public EmbeddableElementDisplayStyle DisplayStyle { get; set; }
         public void BeginInit() { }
         public void EndInit() { }
         public new ComboEditorItems Items { get; }

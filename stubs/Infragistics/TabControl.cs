@@ -90,6 +90,7 @@ namespace Infragistics.Win.UltraWinTabControl
         private readonly UltraTabsCollection tabs;
         private bool syncing;
         public UltraTabControl() { tabs = new UltraTabsCollection(this); }
+        public Appearance ActiveTabAppearance { get; set; } = new Appearance();
         public UltraTabsCollection Tabs { get { return tabs; } }
         public UltraTabSharedControlsPage SharedControlsPage { get; set; }
         public UltraTabSharedControlsPage SharedControls { get { return SharedControlsPage; } }

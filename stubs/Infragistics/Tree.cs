@@ -10,6 +10,19 @@ using System.Windows.Forms;
 namespace Infragistics.Win.UltraWinTree
 {
     public enum NodeStyle { Default, Standard, CheckBox, CheckBoxTriState, OptionButton, Synchronized }
+    public enum ExpandAllType { Always, OnlyNodesWithChildren }
+    public enum NodeConnectorStyle { Default, None, Dotted, Solid, Dashed, Inset }
+
+    /// <summary>Walks the nodes of a collection as UltraTreeNode.</summary>
+    public class NodeEnumerator : IEnumerator
+    {
+        private readonly IEnumerator inner;
+        internal NodeEnumerator(IEnumerator inner) { this.inner = inner; }
+        public UltraTreeNode Current { get { return (UltraTreeNode)inner.Current; } }
+        object IEnumerator.Current { get { return inner.Current; } }
+        public bool MoveNext() { return inner.MoveNext(); }
+        public void Reset() { inner.Reset(); }
+    }
 
     /// <summary>Appearances of a node or of all nodes of a tree.</summary>
     public class Override
@@ -68,6 +81,13 @@ namespace Infragistics.Win.UltraWinTree
         }
         public bool Expanded { get { return IsExpanded; } set { if (value) Expand(); else Collapse(); } }
         public void CollapseAll() { Collapse(false); }
+        /// <summary>Expands the node and its descendants (OnlyNodesWithChildren: those that have child nodes).</summary>
+        public void ExpandAll(ExpandAllType type)
+        {
+            if (type == ExpandAllType.Always || HasNodes) Expand();
+            foreach (UltraTreeNode child in Nodes) child.ExpandAll(type);
+        }
+        public void BringIntoView() { EnsureVisible(); }
         public bool Enabled { get; set; } = true;
         public CheckState CheckedState { get { return Checked ? CheckState.Checked : CheckState.Unchecked; } set { Checked = value == CheckState.Checked; } }
         public Override Override
@@ -100,7 +120,8 @@ namespace Infragistics.Win.UltraWinTree
         public void Clear() { inner.Clear(); }
         public bool Contains(UltraTreeNode node) { return inner.Contains(node); }
         public int IndexOf(UltraTreeNode node) { return inner.IndexOf(node); }
-        public IEnumerator GetEnumerator() { return inner.GetEnumerator(); }
+        public NodeEnumerator GetEnumerator() { return new NodeEnumerator(inner.GetEnumerator()); }
+        IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
 
     /// <summary>The selected nodes (one at most here).</summary>
@@ -151,6 +172,11 @@ namespace Infragistics.Win.UltraWinTree
 
         public UltraTree() { treeOverride.Changed = RequestImages; CheckBoxes = false; columnSettings.FullRowChanged = v => FullRowSelect = v; LabelEdit = true; }
         public ColumnSettings ColumnSettings { get { return columnSettings; } }
+        public Appearance Appearance { get; set; } = new Appearance();
+        /// <summary>None hides the lines between the nodes.</summary>
+        public NodeConnectorStyle NodeConnectorStyle { get { return ShowLines ? NodeConnectorStyle.Default : NodeConnectorStyle.None; } set { ShowLines = value != NodeConnectorStyle.None; } }
+        /// <summary>Raised when a node becomes the active node.</summary>
+        public event AfterNodeChangedEventHandler AfterActivate;
 
         /// <summary>A label is editable only where the node's (or else the tree's) Override allows it.</summary>
         protected override void OnBeforeLabelEdit(NodeLabelEditEventArgs e)
@@ -199,6 +225,7 @@ namespace Infragistics.Win.UltraWinTree
         {
             base.OnAfterSelect(e);
             AfterSelect?.Invoke(this, new SelectEventArgs(new SelectedNodesCollection(e.Node as UltraTreeNode)));
+            AfterActivate?.Invoke(this, new NodeEventArgs(e.Node as UltraTreeNode));
             RequestImages();
         }
         protected override void OnAfterCheck(TreeViewEventArgs e) { base.OnAfterCheck(e); OnAfterCheck(new NodeEventArgs(e.Node as UltraTreeNode)); }

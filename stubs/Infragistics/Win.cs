@@ -13,6 +13,9 @@ namespace Infragistics.Win
     public enum ToolTipDisplayStyle { Default, Standard, BalloonTip, Office2007 }
     public enum ToolTipImage { Default, None, Info, Warning, Error, Custom }
     public enum HAlign { Default, Left, Center, Right }
+    public enum EmbeddableElementDisplayStyle { Default, Standard, Office2000, OfficeXP, Office2003, VisualStudio2005, Office2007, WindowsVista, ScenicRibbon, Office2010, Office2013 }
+    /// <summary>An item a drop-down button shows (the popup control container).</summary>
+    public interface IPopupItem { }
     public enum VAlign { Default, Top, Middle, Bottom }
 
     /// <summary>Look of an element: colours and image. The image may be an Image, or a key/index into an image list.</summary>
@@ -29,6 +32,7 @@ namespace Infragistics.Win
         public Color BackColorDisabled2 { get; set; } = Color.Empty;
         public Color ForeColor { get; set; } = Color.Empty;
         public Color BorderColor { get; set; } = Color.Empty;
+        public Color BorderColor2 { get; set; } = Color.Empty;
         public object Image { get; set; }
         public HAlign TextHAlign { get; set; }
         public VAlign TextVAlign { get; set; }

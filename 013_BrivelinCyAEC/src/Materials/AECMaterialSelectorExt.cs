@@ -899,12 +899,12 @@ namespace Brivelin.CyAEC.Materials
             this.m_MaterialPopupControlContainer.Opening += new CancelEventHandler(this.m_MaterialPopupControlContainer_Opening);
             this.m_MaterialPopupControlContainer.Opened += new EventHandler(this.m_MaterialPopupControlContainer_Opened);
             componentResourceManager.ApplyResources((object)appearance1, "appearance1");
-            this.m_CategoryLabel.Appearance = (AppearanceBase)appearance1;
+            this.m_CategoryLabel.Appearance = appearance1;
             componentResourceManager.ApplyResources((object)this.m_CategoryLabel, "m_CategoryLabel");
             this.m_CategoryLabel.Name = "m_CategoryLabel";
             componentResourceManager.ApplyResources((object)this.m_EntryLabel, "m_EntryLabel");
             componentResourceManager.ApplyResources((object)appearance2, "appearance2");
-            this.m_EntryLabel.Appearance = (AppearanceBase)appearance2;
+            this.m_EntryLabel.Appearance = appearance2;
             this.m_EntryLabel.Name = "m_EntryLabel";
             componentResourceManager.ApplyResources((object)this.m_MaterialInfoButton, "m_MaterialInfoButton");
             this.m_MaterialInfoButton.Name = "m_MaterialInfoButton";

@@ -45,7 +45,7 @@ namespace Brivelin.CyAEC.Model
 			}
 			else
 			{
-				InitializeComponent();
+				InitializeComponentCustom();
 			}
 		}
 		#endregion

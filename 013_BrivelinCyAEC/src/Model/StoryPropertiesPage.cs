@@ -95,7 +95,7 @@ namespace Brivelin.CyAEC.Model
 			}
 			else
 			{
-				InitializeComponent();
+				InitializeControls();
 			}
 			// This null check is needed because the pre-initialized path never creates the check
 			// box.

@@ -59,7 +59,7 @@ namespace Brivelin.CyAEC.Controls.OpeningConstruction {
             preInitSize = (System.Drawing.Size) resources.GetObject("$this.Size");
             preInitText = resources.GetString("$this.Text");
          } else {
-            W();
+            InitializeLayout();
          }
       }
 
