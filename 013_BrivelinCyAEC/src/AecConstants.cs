@@ -11,6 +11,14 @@ namespace Brivelin.CyAEC
         internal const string MatControlPointSurface = "MatControlPointSurface";
         internal const string MatSurface = "MatSurface";
 
+        // the AEC tables' settings category, its net layout area section and the DIN 277 split height option
+        internal static class AecTables
+        {
+            internal const string Settings = "Settings";
+            internal const string NetLayoutArea = "NetLayoutArea";
+            internal const string SplitHeight = "SplitHeight";
+        }
+
         internal static class Resource
         {
             internal const string AEC_TABLES_CONFIG_FILE_NAME = "AEC_TABLES_CONFIG_FILE_NAME";

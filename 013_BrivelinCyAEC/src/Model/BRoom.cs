@@ -769,10 +769,11 @@ namespace Brivelin.CyAEC.Model
             return newcontour;
         }
 
-        /// <summary>The room's floor (the name another version's callers give OnNewRoomSet).</summary>
-        internal void ConstructRoomFloor(BFoil foil, bool adjustContour, WallSegmentList segList)
+        /// <summary>The room's floor fitted again to the openings of the walls around it.</summary>
+        internal void ConstructRoomFloor(WallSegmentList segList)
         {
-            OnNewRoomSet(foil, adjustContour, segList);
+            if (floor != null)
+                floor.AdjustContourToOpenings(true, segList);
         }
 
         /// <summary>
@@ -2046,13 +2047,13 @@ namespace Brivelin.CyAEC.Model
         {
             double height = 1.5;
 
-            var aecSettings = AECManager.AecTables.Categories[AECManager.AecTables.Settings];
+            var aecSettings = AECManager.AecTables.Categories[AecConstants.AecTables.Settings];
             if (aecSettings != null)
             {
-                var subSettings = aecSettings.Categories[AECManager.AecTables.NetLayoutArea];
+                var subSettings = aecSettings.Categories[AecConstants.AecTables.NetLayoutArea];
                 if (subSettings != null)
                 {
-                    var suspZoneForArea = subSettings.Options[AECManager.AecTables.SplitHeight];
+                    var suspZoneForArea = subSettings.Options[AecConstants.AecTables.SplitHeight];
                     if (suspZoneForArea != null)
                     {
                         if (suspZoneForArea.Value != null)

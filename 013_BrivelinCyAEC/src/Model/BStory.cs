@@ -3381,12 +3381,12 @@ namespace Brivelin.CyAEC.Model
 					if (newRooms[i].Floor != null)
 					{
 						newRooms[i].Document.ViewManRemove (newRooms[i].Floor, false);
-						newRooms[i].Floor.ConvertTo (deletedRooms[idx].Floor);
+						newRooms[i].Floor.SetPropsAndDataFromObject (deletedRooms[idx].Floor);
                     
 						if (newRooms[i].Cladding != null)
 						{
 							newRooms[i].Document.ViewManRemove (newRooms[i].Cladding, false);
-							newRooms[i].Cladding.ConvertTo (deletedRooms[idx].Cladding);
+							newRooms[i].Cladding.CopyCladdingFrom (deletedRooms[idx].Cladding);
 							newRooms[i].Cladding.ConstructSolidGeometry();
 							newRooms[i].Document.ViewManInsert (newRooms[i].Cladding, false);
 						}
@@ -3410,12 +3410,12 @@ namespace Brivelin.CyAEC.Model
 					if (room != null)
 					{
 						// order new rooms
-						newRooms[i].ConvertTo(room);
+						newRooms[i].UseSourcePropertyData(room);
 						idxOfWhat = deletedRooms.IndexOf (room);
 					}
 					else
 					{
-						newRooms[i].ConvertTo(deletedRooms[0]);
+						newRooms[i].UseSourcePropertyData(deletedRooms[0]);
 					}
     
 					deletedRooms.RemoveAt(idxOfWhat);

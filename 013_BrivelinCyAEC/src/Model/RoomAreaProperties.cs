@@ -112,6 +112,13 @@ namespace Brivelin.CyAEC.Model
 			set{_areaTypeEntry = value;}
 		}
 		/// <summary>
+		/// The option of the area type's table entry that holds its usage (stand-in key: its own name).
+		/// </summary>
+		public string AreaTypeResult
+		{
+			get { return "AreaTypeResult"; }
+		}
+		/// <summary>
 		/// Gets or sets the room boundary type.
 		/// </summary>
 		public BoundaryType Bounds
