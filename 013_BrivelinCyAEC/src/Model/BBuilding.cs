@@ -589,6 +589,49 @@ namespace Brivelin.CyAEC.Model
 			this.currentApartment = apartment;
 		}
 
+        /// <summary>
+        /// Puts the new story above or below its source story (the stories beyond move by its
+        /// height), gives it a foil for each foil of the source to transfer (all, or the chosen
+        /// ones) holding copies of their transferable objects moved to the new story's level, and
+        /// makes it the current story.
+        /// </summary>
+        private bool AddStory(BStory newStory, StoryTransferProperties transferProps)
+        {
+            BStory source = transferProps.SourceStory;
+            bool above = transferProps.Above;
+            double levelOffset = above ? source.Height : -newStory.Height;
+            newStory.Props.Level = source.Level + levelOffset;
+            NewStoryRelocateAdjacent(source, newStory.Height, above);
+            AddStory(source, newStory, above);
+
+            foreach (BFoil foil in source.Foils.BaseObjectList)
+            {
+                if (foil == null || (!transferProps.FoilTransferAll && !transferProps.FoilTransferGuids.Contains(foil.ObjectGuid)))
+                    continue;
+                WorkingPlane plane = new WorkingPlane(foil.WorkingPlane.Name, foil.WorkingPlane);
+                plane.PlanePoint.z += levelOffset;
+                BFoilAEC newFoil = new BFoilAEC(Document, newStory, foil.WorkingPlane.Name, plane);
+                Document.Insert(newFoil, (BFoil)null, Document.UndoMode.None);
+                newStory.AddFoil(newFoil);
+                if (transferProps.ObjectTransfer == StoryTransferProperties.ObjectTransferType.None)
+                    continue;
+
+                BaseObjectCollList oneWayRefs = CollectOneWayReferences(foil, transferProps);
+                GuidCollList oldGuids = new GuidCollList();
+                GuidCollList newGuids = new GuidCollList();
+                foreach (BaseObject obj in foil.BaseObjectList)
+                {
+                    if (IsTransferable(obj, transferProps, oneWayRefs, true))
+                        CopyObjectToNewFoil(obj, transferProps, newFoil, oneWayRefs, oldGuids, newGuids);
+                }
+                foreach (BaseObject obj in newFoil.BaseObjectList)
+                    ApplyNewStoryOffset(newStory, source, obj, levelOffset);
+            }
+
+            currentStory = newStory;
+            return true;
+        }
+
         public void AddStory()
         {
             BStory newStory = new BStory(this.Document, this,
