@@ -576,6 +576,20 @@ namespace Brivelin.CyAEC.Elements
 			return false;
 		}
 
+		// the niche as the room that owns the window last computed it (a copy)
+		private Solid nicheSolidByOwnerRoom;
+
+		/// <summary>The niche as the owning room computed it for its areas (null before).</summary>
+		public Solid NicheSolidByOwnerRoom { get { return nicheSolidByOwnerRoom; } }
+
+		/// <summary>Keeps a copy of the niche the owning room computed; the earlier copy is disposed.</summary>
+		public void SetNicheSolidByOwnerRoom(Solid niche)
+		{
+			if (nicheSolidByOwnerRoom != null)
+				nicheSolidByOwnerRoom.Dispose();
+			nicheSolidByOwnerRoom = niche == null ? null : (Solid)niche.Clone();
+		}
+
 		/// <summary>
 		/// Returns the niche solid.
 		/// </summary>

@@ -180,9 +180,9 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 	/// </summary>
 	[Serializable]
 	public class TerrainFormHeightPointProperties : AECProperties, ICyDialogPageProvider, ICyDialogDefaultsProvider {
-		public TerrainFormHeightPointProperties(Vector3 newPoint) : base(typeof(TerrainFormHeightPoint)) {
+		public TerrainFormHeightPointProperties(Vector3 newPoint) : base(typeof(TerrainFormHeightPoint), 0) {
 			point	= new Vector3(newPoint);
-			this.textProps = new TextProperties(typeof(TerrainFormHeightPoint));
+			this.textProps = new TextProperties(typeof(TerrainFormHeightPoint), 0);
 		}
 
 		private Vector3 point;
