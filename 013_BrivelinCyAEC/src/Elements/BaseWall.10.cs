@@ -60,8 +60,13 @@ namespace Brivelin.CyAEC.Elements
             key.Append('|').Append(topMatID).Append(',').Append(bottomMatID).Append(',').Append(lateralMatID);
             if (Props.Materials.Count > lateralMatID && lateralMatID >= 0)
                 key.Append(',').Append(Props.Materials[lateralMatID].VisuMaterialIndex);
+            // the outline's points in sorted order: BuildSolid reverses the outline before it is
+            // kept, so the key must not depend on the point order
+            List<string> points = new List<string>();
             foreach (Vector2 p in poly.Points)
-                key.Append('|').Append(p.x).Append(',').Append(p.y);
+                points.Add(p.x.ToString("R") + "," + p.y.ToString("R"));
+            points.Sort(System.StringComparer.Ordinal);
+            key.Append('|').Append(string.Join(";", points.ToArray()));
             return key.ToString();
         }
 
