@@ -14,6 +14,9 @@ namespace Infragistics.Win
     public enum EmbeddableElementDisplayStyle { Default, Standard, Office2007 }
     public enum ToolTipImage { Default, None, Info, Warning, Error, Custom }
     public enum HAlign { Default, Left, Center, Right }
+    public enum EmbeddableElementDisplayStyle { Default, Standard, Office2000, OfficeXP, Office2003, VisualStudio2005, Office2007, WindowsVista, ScenicRibbon, Office2010, Office2013 }
+    /// <summary>An item a drop-down button shows (the popup control container).</summary>
+    public interface IPopupItem { }
     public enum VAlign { Default, Top, Middle, Bottom }
     public enum Alpha { Default, UseAlphaLevel, Opaque, Transparent }
 
@@ -33,6 +36,7 @@ namespace Infragistics.Win
         public Color BackColorDisabled2 { get; set; } = Color.Empty;
         public Color ForeColor { get; set; } = Color.Empty;
         public Color BorderColor { get; set; } = Color.Empty;
+        public Color BorderColor2 { get; set; } = Color.Empty;
         public object Image { get; set; }
         public HAlign TextHAlign { get; set; }
         public string TextHAlignAsString { get { return TextHAlign.ToString(); } set { TextHAlign = (HAlign)Enum.Parse(typeof(HAlign), value); } }

@@ -508,7 +508,7 @@ namespace Brivelin.CyAEC.Elements
 			BaseOpeningElementContour elementContourCopy = (BaseOpeningElementContour)elementContour.Clone();
 			elementContourCopy.ScaleTo(this.Width, this.Height);
 			Poly2 p = elementContourCopy.GetPolygon();
-			p.Winding = Util.WindingRule.Undefined;
+			p.Winding = Util.WindingRule.None;
 			// The contour is scaled to the current size, turned by the normal rotation, raised
 			// into the XZ plane and tilted to the roof slope. Each step works on a copy so the
 			// stored contour keeps its original size.
@@ -574,6 +574,20 @@ namespace Brivelin.CyAEC.Elements
 				return true;
 			}
 			return false;
+		}
+
+		// the niche as the room that owns the window last computed it (a copy)
+		private Solid nicheSolidByOwnerRoom;
+
+		/// <summary>The niche as the owning room computed it for its areas (null before).</summary>
+		public Solid NicheSolidByOwnerRoom { get { return nicheSolidByOwnerRoom; } }
+
+		/// <summary>Keeps a copy of the niche the owning room computed; the earlier copy is disposed.</summary>
+		public void SetNicheSolidByOwnerRoom(Solid niche)
+		{
+			if (nicheSolidByOwnerRoom != null)
+				nicheSolidByOwnerRoom.Dispose();
+			nicheSolidByOwnerRoom = niche == null ? null : (Solid)niche.Clone();
 		}
 
 		/// <summary>

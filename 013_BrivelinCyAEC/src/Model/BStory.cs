@@ -3381,12 +3381,12 @@ namespace Brivelin.CyAEC.Model
 					if (newRooms[i].Floor != null)
 					{
 						newRooms[i].Document.ViewManRemove (newRooms[i].Floor, false);
-						newRooms[i].Floor.ConvertTo (deletedRooms[idx].Floor);
+						newRooms[i].Floor.SetPropsAndDataFromObject (deletedRooms[idx].Floor);
                     
 						if (newRooms[i].Cladding != null)
 						{
 							newRooms[i].Document.ViewManRemove (newRooms[i].Cladding, false);
-							newRooms[i].Cladding.ConvertTo (deletedRooms[idx].Cladding);
+							newRooms[i].Cladding.CopyCladdingFrom (deletedRooms[idx].Cladding);
 							newRooms[i].Cladding.ConstructSolidGeometry();
 							newRooms[i].Document.ViewManInsert (newRooms[i].Cladding, false);
 						}
@@ -3410,12 +3410,12 @@ namespace Brivelin.CyAEC.Model
 					if (room != null)
 					{
 						// order new rooms
-						newRooms[i].ConvertTo(room);
+						newRooms[i].UseSourcePropertyData(room);
 						idxOfWhat = deletedRooms.IndexOf (room);
 					}
 					else
 					{
-						newRooms[i].ConvertTo(deletedRooms[0]);
+						newRooms[i].UseSourcePropertyData(deletedRooms[0]);
 					}
     
 					deletedRooms.RemoveAt(idxOfWhat);
@@ -4371,7 +4371,7 @@ namespace Brivelin.CyAEC.Model
 			Poly2Ex result;
 			if (wallContours.ContourCount > 0)
 			{
-				result = Poly2Clipper.Clip (Poly2Clipper.OperationType.Union, new Poly2Ex (outline), wallContours);
+				result = new Poly2Ex (Poly2Clipper.Clip (Poly2Clipper.OperationType.Union, new Poly2Ex (outline), wallContours));
 			}
 			else
 			{
@@ -4505,7 +4505,7 @@ namespace Brivelin.CyAEC.Model
 						contour.Winding = result.Contours[0].Winding;
 					}
 
-					result = Poly2Clipper.Clip (Poly2Clipper.OperationType.Union, result, wallContours);
+					result = new Poly2Ex (Poly2Clipper.Clip (Poly2Clipper.OperationType.Union, result, wallContours));
 				}
 			}
 

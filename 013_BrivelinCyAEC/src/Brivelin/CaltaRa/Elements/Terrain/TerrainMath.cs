@@ -269,7 +269,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             int l=points.Count;
             // Works on a sorted copy so the caller's list keeps its order; vertices in the result
             // come from this copy.
-            Vertex3List arr=(Vertex3List)points.Clone();
+            Vertex3List arr=points.Copy();
             arr.Sort();
             int r;
             // Three slots after the l input points hold the super-triangle corners at indices l,
