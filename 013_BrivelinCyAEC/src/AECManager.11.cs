@@ -1,4 +1,6 @@
 using Brivelin.CyAEC.Elements;
+using Brivelin.CyCore.Collections;
+using Brivelin.CySolid.Collections;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyCore;
 
@@ -69,6 +71,81 @@ namespace Brivelin.CyAEC
         {
             if (env.Terrain != null && env.Terrain.TerrainObject != null)
                 env.Terrain.TerrainObject.Rebuild(false);
+        }
+
+        // The roofs the given walls reach (each wall against every roof of the document, since a
+        // roof may stand on a storey above the walls') are clipped again with their geometry rebuilt.
+        private static void MeUpdateRoofs(BEnvironment env, BStory story, BaseObjectCollList walls)
+        {
+            if (!clipping || walls == null || walls.Count == 0) return;
+            BaseObjectCollList roofs = new BaseObjectCollList();
+            foreach (BaseWall wall in walls)
+                ClipRoofs(env, ObjectSearchScope.Document, null, ClipObjectType.Wall, wall, roofs);
+            ClipRoofs(env, roofs, true);
+        }
+
+        // The walls are rebuilt and clipped against the ceilings and roofs of the scope.
+        private static void ClipRoofOrCeilingDelegate(BEnvironment env, BaseObjectCollList walls, ObjectSearchScope scope, BaseObject parent)
+        {
+            ClipCeilingDelegate(env, walls, env.GetObjects(scope, parent, typeof(BaseCeiling)), env.GetObjects(scope, parent, typeof(BaseRoof), true), true);
+        }
+
+        // Every room's internal cladding in the document is built again and cut by all roofs,
+        // ceilings, roof windows, chimneys and supports.
+        private static void ClipAreaWithRoofInAllDoc(BEnvironment env)
+        {
+            if (!clipping) return;
+            BaseObjectCollList claddings = GetRoofClippedCladdings(env, env.GetObjects(ObjectSearchScope.Document, null, typeof(BRoom)));
+            ClipInternalCladdings(env, claddings, env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseCeiling)),
+                env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoofWindow)), env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseChimney)),
+                env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseSupport)), env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true), true);
+        }
+
+        // The sides 0 and 2 of the walls the intersection touched join the sides the rooms are
+        // built from again (a null list is left as it is: the caller seeds it later).
+        private static void AddToUpdateRooms(System.Collections.ArrayList wallSides, BaseObjectCollList relatedComponents)
+        {
+            if (wallSides == null || relatedComponents == null) return;
+            foreach (object obj in relatedComponents)
+            {
+                BaseWall wall = obj as BaseWall;
+                if (wall == null) continue;
+                for (int i = 0; i < 4; i += 2)
+                    if (!wallSides.Contains(wall.WallSides[i])) wallSides.Add(wall.WallSides[i]);
+            }
+        }
+
+        // The floors of the rooms on the wall's sides fit their openings again.
+        private static void UpdateRooms(BaseWall wall)
+        {
+            BEnvironment env = GetEnvironment(wall.Document);
+            if (env == null) return;
+            BaseObjectCollList walls = new BaseObjectCollList();
+            walls.Add(wall);
+            ClipRooms(env, walls);
+        }
+
+        // Floors (rebuilt first when asked) cut by the walls, chimneys, supports and, when asked,
+        // the construction layer of the roofs.
+        private static void ClipFloors(BEnvironment env, BaseObjectCollList floors, BaseObjectCollList walls, BaseObjectCollList chims, BaseObjectCollList supports, BaseObjectCollList roofs, bool rebuild, bool withRoofs)
+        {
+            if (floors == null || floors.Count == 0) return;
+            if (rebuild)
+            {
+                foreach (object obj in floors)
+                {
+                    BaseFloor floor = obj as BaseFloor;
+                    if (floor == null) continue;
+                    env.Document.ViewManRemove(floor, false);
+                    floor.ConstructSolidGeometry();
+                    env.Document.ViewManInsert(floor, false);
+                }
+            }
+            SolidCollList roofSolids = new SolidCollList();
+            if (withRoofs && roofs != null)
+                foreach (BaseRoof roof in roofs)
+                    roofSolids.Add(GetRoofSolid(env, roof, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
+            ClipFloors(env, walls, floors, chims, supports, roofSolids);
         }
     }
 }

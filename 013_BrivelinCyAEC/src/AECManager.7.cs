@@ -116,7 +116,7 @@ namespace Brivelin.CyAEC
                     // The rooms touched by the chimney are gathered first. Steps that follow rely
                     // on this list: clipping room volumes and collecting the claddings.
                     ClipRooms(environment, ObjectSearchScope.Document, null, ClipObjectType.Chimney, refObjects, chims);
-                    ClipRooms(environment, objects, false);
+                    ClipRoofs(environment, objects, false);
                     ClipFloors(environment, ceilingList, null, refObjects, null, null, false, true);
                     ClipCeilings(environment, list4, null, null, refObjects, false);
                     ClipRooms(environment, chims, null, null, null, refObjects, true);
@@ -234,7 +234,7 @@ namespace Brivelin.CyAEC
                     // list9 is filled with the rooms whose contour overlaps the chimney footprint,
                     // and all later room and cladding steps work on that list.
                     ClipRooms(environment, ObjectSearchScope.Document, null, ClipObjectType.Chimney, refObjects, list9);
-                    ClipRooms(environment, list6, false);
+                    ClipRoofs(environment, list6, false);
                     ClipFloors(environment, claddingList, upstandBeams, solidsToClipAgainst, list5, list6, true, true);
                     ClipCeilings(environment, roomsClippedByRoofs, null, list6, solidsToClipAgainst, true);
                     ClipRooms(environment, list9, roomsClippedByRoofs, list6, list5, solidsToClipAgainst, true);
