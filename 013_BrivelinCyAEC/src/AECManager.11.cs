@@ -147,5 +147,14 @@ namespace Brivelin.CyAEC
                     roofSolids.Add(GetRoofSolid(env, roof, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
             ClipFloors(env, walls, floors, chims, supports, roofSolids);
         }
+
+        // The bearers among the given components are clipped again against the document's roofs.
+        private static void ClipBearers(BEnvironment env, BaseObjectCollList components)
+        {
+            BaseObjectCollList bearers = new BaseObjectCollList();
+            foreach (object obj in components)
+                if (obj is BaseBearer) bearers.Add((BaseBearer)obj);
+            ClipBearers(env, bearers, env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true), false);
+        }
     }
 }

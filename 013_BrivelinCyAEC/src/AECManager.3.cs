@@ -292,7 +292,7 @@ namespace Brivelin.CyAEC
                     }
                 }
                 // Ceilings come from the current building, but roofs come from the whole document.
-                BaseObjectCollList ceilingList = AECManager.GetCeilingObjects(env, ObjectSearchScope.CurrentBuilding, null, true);
+                BaseObjectCollList ceilingList = env.GetObjects(ObjectSearchScope.CurrentBuilding, null, typeof(BaseCeiling), true);
 
                 BaseObjectCollList roofList = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true);
                 // ActDoc is true, so each wall is rebuilt before it is clipped and earlier cuts do
@@ -569,7 +569,7 @@ namespace Brivelin.CyAEC
                         IIBaseObjectEnumerator enumerator = List_of_BaseCeilingObjects.GetEnumerator();
                         while (enumerator.MoveNext())
                         {
-                            BaseCeiling baseCeiling = (BaseCeiling)enumerator.Current;
+                            AECElement baseCeiling = (AECElement)enumerator.Current;
                             // Dormer walls are never clipped against ceilings.
                             if (Wall_item.IsDormerWall) continue;//do not clip dormer walls against ceilings, since they are internal elements
                             Wall_item.ClipAgainstCeiling(baseCeiling.Solids);
@@ -586,7 +586,7 @@ namespace Brivelin.CyAEC
                             // inner cladding clip is skipped for it.
                             if (dormer.DormerProperties.SecFront.WallInfo.WallGuid == Wall_item.ObjectGuid)
                             {
-                                if ( dormer.DormerProperties.SecFront.WallInfo.SupportingPointType == SupportingPointType.Column
+                                if ( dormer.DormerProperties.SecFront.WallInfo.SupportingPointType == eSupportingPoint.Column
                                    )
                                 {
                                     topCapExists = false;

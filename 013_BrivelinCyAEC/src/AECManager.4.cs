@@ -52,9 +52,9 @@ namespace Brivelin.CyAEC {
           
           // The wall is clipped against the story's bearers and all roofs first; then the bearers
           // that clip against this wall are clipped.
-          AECManager.BearersClipExecution(pEnv, walls, bearers, roofs, true);
+          AECManager.ClipCeilingDelegate(pEnv, walls, bearers, roofs, true);
 
-          BaseObjectCollList bearersToClip  = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
+          BaseObjectCollList bearersToClip  = AECManager.strikeThroughObjects(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
           AECManager.strikeThroughObjects(pEnv, bearersToClip, null, null, null, null, false, true);
         }
       }
@@ -158,7 +158,7 @@ namespace Brivelin.CyAEC {
                   // saved ID is still consumed.
                   if (materialList.Count > (int)innerMatIDList[innerMatIndex])
                   {
-                    wallSeg.SetInnerMat(materialList[(int)innerMatIDList[innerMatIndex]]);
+                    wallSeg.SetInnerMat((AECMaterial)materialList[(int)innerMatIDList[innerMatIndex]]);
                     if ((int)innerMatIDList[innerMatIndex] < texTransList.Count)
 	                  {
                       // The copy always goes into the last entry of the wall's current texture
@@ -236,7 +236,7 @@ namespace Brivelin.CyAEC {
 
         pWall.Move(translationVector, false);
         
-        foreach (IBaseOpening opening in pWall.Openings)
+        foreach (BaseOpening opening in pWall.Openings)
         {
           opening.Move(translationVector, false);
         }
@@ -271,9 +271,9 @@ namespace Brivelin.CyAEC {
           BaseObjectCollList bearers        = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, true);
           BaseObjectCollList roofs          = pEnv.GetObjects(ObjectSearchScope.Document, null, typeof(CyAEC.Elements.BaseRoof), true);
 
-          AECManager.BearersClipExecution(pEnv, walls, bearers, roofs, true);
+          AECManager.ClipCeilingDelegate(pEnv, walls, bearers, roofs, true);
 
-          BaseObjectCollList bearersToClip  = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
+          BaseObjectCollList bearersToClip  = AECManager.strikeThroughObjects(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
           AECManager.strikeThroughObjects(pEnv, bearersToClip, null, null, null, null, false, true);
         }
       }
@@ -361,7 +361,7 @@ namespace Brivelin.CyAEC {
                 {
                   if (materialList.Count > (int)innerMatIDList[innerMatIndex])
                   {
-                    wallSeg.SetInnerMat(materialList[(int)innerMatIDList[innerMatIndex]]);
+                    wallSeg.SetInnerMat((AECMaterial)materialList[(int)innerMatIDList[innerMatIndex]]);
                     if ((int)innerMatIDList[innerMatIndex] < texTransList.Count)
 	                  {
                       pWall.Props.TextureTransformList[pWall.Props.TextureTransformList.Count - 1].CopyValuesFrom(texTransList[(int)innerMatIDList[innerMatIndex]]);
@@ -426,10 +426,10 @@ namespace Brivelin.CyAEC {
       {
         BaseObjectCollList storeyBearers    = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pStory, true);
         BaseObjectCollList roofs            = pEnv.GetObjects(ObjectSearchScope.Document, null, typeof(CyAEC.Elements.BaseRoof), true);
-        AECManager.BearersClipExecution(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Ceiling, storeyBearers, pWalls);
-        AECManager.BearersClipExecution(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Roof, roofs, pWalls);
+        AECManager.CollectWallsToClip(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Ceiling, pEnv.GetObjects(ObjectSearchScope.GivenObject, pStory, typeof(BaseCeiling)), pWalls);
+        AECManager.CollectWallsToClip(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Roof, roofs, pWalls);
 
-        AECManager.BearersClipExecution(pEnv, pWalls, storeyBearers, roofs, true);
+        AECManager.ClipCeilingDelegate(pEnv, pWalls, storeyBearers, roofs, true);
 
         if (Settings.Diverse.AutoWallClipping == true)
 	      {

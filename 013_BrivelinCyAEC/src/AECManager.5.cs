@@ -136,7 +136,7 @@ namespace Brivelin.CyAEC
             var wallObjList = new BaseObjectCollList();
             CollectWallsToClip(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, wallObjList);
             BaseObjectCollList ceilingList = ClipCeilings(env, ObjectSearchScope.Document, null, true);
-            BaseObjectCollList bearerList = ClipBearers(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList);
+            BaseObjectCollList bearerList = strikeThroughObjects(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList);
             BaseObjectCollList upstandBeamList = GetBearers(env, ObjectSearchScope.Document, null, WallType.UpstandBeam);
             BaseObjectCollList underBeamList = GetBearers(env, ObjectSearchScope.Document, null, WallType.UnderBeam);
             var supportObjList = new BaseObjectCollList();
@@ -154,7 +154,7 @@ namespace Brivelin.CyAEC
             ClipRoofs(env, roofList, false);
             ClipBearers(env, underBeamList, roofList, true);
             ClipCeilings(env, ceilingList, null, roofList, chimneyList, true);
-            ClipBearers(env, bearerList, upstandBeamList, chimneyList, supportObjList, roofList, true, true);
+            strikeThroughObjects(env, bearerList, upstandBeamList, chimneyList, supportObjList, roofList, true, true);
             ClipCeilingDelegate(env, wallObjList, ceilingList, roofList, true);
             ClipRooms(env, spaceObjList, ceilingList, roofList, supportObjList, chimneyList, true);
             // Dependent spaces are taken from the clipped spaces, so this must run after the first
@@ -179,7 +179,7 @@ namespace Brivelin.CyAEC
             CollectWallsToClip(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, wallObjList);
             var ceilingObjList = new BaseObjectCollList();
             ClipCeilings(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, ceilingObjList);
-            BaseObjectCollList bearerList = ClipBearers(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList);
+            BaseObjectCollList bearerList = strikeThroughObjects(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList);
             var supportObjList = new BaseObjectCollList();
             collectIntersectingSupports(env, ObjectSearchScope.Document, null, ClipObjectType.Roof, roofList, supportObjList);
             BaseObjectCollList underBeamList = GetBearers(env, ObjectSearchScope.Document, null, WallType.UnderBeam);
@@ -197,7 +197,7 @@ namespace Brivelin.CyAEC
             // Chimneys are not passed here, so ceilings are clipped against roofs only.
             ClipCeilings(env, ceilingObjList, null, roofList, null, false);
             strikeThroughSupport(env, supportObjList, roofList, null, false);
-            ClipBearers(env, bearerList, null, null, null, roofList, false, true);
+            strikeThroughObjects(env, bearerList, null, null, null, roofList, false, true);
             ClipCeilingDelegate(env, wallObjList, null, roofList, false);
             ClipBearers(env, underBeamList, roofList, false);
         }
@@ -252,12 +252,14 @@ namespace Brivelin.CyAEC
             if (!m_DoClip) return;
 
             // Only wall children of the dormer are clipped; other children are skipped.
+            BaseObjectCollList walls = new BaseObjectCollList();
             foreach (AECElement element in dormer.Children)
             {
                 BaseWall wallObj = element as BaseWall;
                 if (wallObj == null) continue;
-                ClipWalls(env, wallObj, false, false);
+                walls.Add(wallObj);
             }
+            ClipCeilingDelegate(env, walls, null, env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true), false);
         }
 
         /// <summary>
@@ -269,7 +271,7 @@ namespace Brivelin.CyAEC
         private static void ClipRoofs(BEnvironment env, BaseObjectCollList roofList, bool updateGeometry)
         {
             if (roofList == null || roofList.Count == 0) return;
-            using (IBaseObjectEnumerator enumerator = roofList.GetEnumerator())
+            IIBaseObjectEnumerator enumerator = roofList.GetEnumerator();
             {
                 while (enumerator.MoveNext())
                 {
@@ -474,7 +476,7 @@ namespace Brivelin.CyAEC
             var ceilingObjList = new BaseObjectCollList(); // objects to process for ceiling
             ceilingObjList.Add(ceilingObj);
             var openingObjList = new BaseObjectCollList();
-            ClipOpenings(env, ObjectSearchScope.Document, null, ClipObjectType.Ceiling, ceilingObj, openingObjList);
+            ClipCeilings(env, ObjectSearchScope.Document, null, ClipObjectType.Ceiling, ceilingObj, openingObjList);
             var roofObjList = new BaseObjectCollList(); // objects to process for roof
             ClipRoofs(env, ObjectSearchScope.Document, null, ClipObjectType.Ceiling, ceilingObj, roofObjList);
             var chimneyObjList = new BaseObjectCollList();

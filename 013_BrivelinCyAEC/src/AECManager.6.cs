@@ -319,11 +319,11 @@ namespace Brivelin.CyAEC
             // The floors of the storey that the support's plan rectangle overlaps.
             BaseObjectCollList interSecSupports = strikeThroughObjects(env, ObjectSearchScope.GivenObject, st, ClipObjectType.Support, toClipObject);
             BaseObjectCollList objects = new BaseObjectCollList();
-            collectIntersectingObjects(env, ObjectSearchScope.GivenObject, st, ClipObjectType.Support, toClipObject, objects);
+            ClipRooms(env, ObjectSearchScope.GivenObject, st, ClipObjectType.Support, toClipObject, objects);
             BaseObjectCollList intersectingUpstandBearers = GetBearers(env, ObjectSearchScope.GivenObject, st, WallType.UpstandBeam);
             BaseObjectCollList intersectingChimneys = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseChimney));
             BaseObjectCollList tmpObjs3 = new BaseObjectCollList();
-            strikeThroughObjects(env, ObjectSearchScope.Document, null, ClipObjectType.Support, obj, tmpObjs3);
+            ClipRoofs(env, ObjectSearchScope.Document, null, ClipObjectType.Support, obj, tmpObjs3);
             BaseObjectCollList carryOn2 = GetBearers(env, ObjectSearchScope.GivenObject, st, true);
             BaseObjectCollList intersectingRoofWindows = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoofWindow));
 
@@ -464,11 +464,11 @@ namespace Brivelin.CyAEC
             BaseObjectCollList toClipSup = new BaseObjectCollList();
             int ind3 = toClipSup.Add(obj);
             BaseObjectCollList interSecSupports = new BaseObjectCollList();
-            strikeThroughObjects(env, ObjectSearchScope.Document, null, ClipObjectType.Support, obj, interSecSupports);
+            ClipRoofs(env, ObjectSearchScope.Document, null, ClipObjectType.Support, obj, interSecSupports);
             BaseObjectCollList interSecCeilings = GetBearers(env, ObjectSearchScope.GivenObject, st, true);
             BaseObjectCollList interSecFloors = env.GetObjects(ObjectSearchScope.GivenObject, st, typeof(BaseFloor));
             BaseObjectCollList toStrike = new BaseObjectCollList();
-            collectIntersectingObjects(env, ObjectSearchScope.GivenObject, st, ClipObjectType.Support, toClipSup, toStrike);
+            ClipRooms(env, ObjectSearchScope.GivenObject, st, ClipObjectType.Support, toClipSup, toStrike);
 
             //raus
             strikeThroughSupport(env, toClipSup, interSecSupports, interSecCeilings, false);

@@ -54,7 +54,7 @@ namespace Brivelin.CyAEC
       // The flag true on the wall lookup also pulls in walls from the neighbour story, as the
       // trailing comment states.
       BaseObjectCollList PllBWallList     = Environment.GetObjects(SearchScope, StoryMussAlleSchraegenSchneiden, typeof(BaseWall),  true);// pll has to get updated with all from neighbour story
-      BaseObjectCollList PllCwmzList      = GetCwmzList(Environment, SearchScope, StoryMussAlleSchraegenSchneiden, true);
+      BaseObjectCollList PllCwmzList      = Environment.GetObjects(SearchScope, StoryMussAlleSchraegenSchneiden, typeof(BaseCeiling), true);
       BaseObjectCollList PllBFloorList    = Environment.GetObjects(SearchScope, StoryMussAlleSchraegenSchneiden, typeof(BaseFloor));
       BaseObjectCollList PllBearerList    = Environment.GetObjects(SearchScope, StoryMussAlleSchraegenSchneiden, typeof(BaseBearer));
       BaseObjectCollList PllSupportList   = Environment.GetObjects(SearchScope, StoryMussAlleSchraegenSchneiden, typeof(BaseSupport));
@@ -71,9 +71,9 @@ namespace Brivelin.CyAEC
 
       // The auxiliary rooms are derived from the room list just updated, and they are additionally
       // trimmed against roof windows.
-      BaseObjectCollList PllAuxERoomsList = GetAuxERoomsListForUpdateExtentsModell(Environment, PllERoomsList);
+      BaseObjectCollList PllAuxERoomsList = GetRoofClippedCladdings(Environment, PllERoomsList);
 
-      strikeThroughObjects(Environment, PllAuxERoomsList, PllCwmzList, PllRoofWindList, PllChimneyList, PllSupportList, PllBRoofList, true);
+      ClipInternalCladdings(Environment, PllAuxERoomsList, PllCwmzList, PllRoofWindList, PllChimneyList, PllSupportList, PllBRoofList, true);
     }
 
     /// <summary>

@@ -122,7 +122,7 @@ namespace Brivelin.CyAEC.Elements.Roof
   /// <summary>
   /// OnCeiling is 0 and so is the default for an unset field.
   /// </summary>
-  public enum eSupportingPoint { OnCeiling = 0, OnRafters = 1 };
+  public enum eSupportingPoint { OnCeiling = 0, OnRafters = 1, Column = 2 };
 
   #region ePurlinBurrType
   /// <summary>
