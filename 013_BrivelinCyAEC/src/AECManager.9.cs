@@ -54,7 +54,7 @@ namespace Brivelin.CyAEC
       // The flag true on the wall lookup also pulls in walls from the neighbour story, as the
       // trailing comment states.
       BaseObjectCollList PllBWallList     = Environment.GetObjects(SearchScope, StoryMussAlleSchraegenSchneiden, typeof(BaseWall),  true);// pll has to get updated with all from neighbour story
-      BaseObjectCollList PllCwmzList      = Environment.GetObjects(SearchScope, StoryMussAlleSchraegenSchneiden, typeof(BaseCeiling), true);
+      BaseObjectCollList PllCwmzList      = ClipCeilings(Environment, SearchScope, StoryMussAlleSchraegenSchneiden, true);
       BaseObjectCollList PllBFloorList    = Environment.GetObjects(SearchScope, StoryMussAlleSchraegenSchneiden, typeof(BaseFloor));
       BaseObjectCollList PllBearerList    = Environment.GetObjects(SearchScope, StoryMussAlleSchraegenSchneiden, typeof(BaseBearer));
       BaseObjectCollList PllSupportList   = Environment.GetObjects(SearchScope, StoryMussAlleSchraegenSchneiden, typeof(BaseSupport));
@@ -136,9 +136,9 @@ namespace Brivelin.CyAEC
       ClipFloors(Environment, PllBearerWallList, PllBFloorList, PllBChimneyList, PllSupportList, PllSolAboveConstrLayerList);
       // Runs after walls and bearers have been cut, so the roof solids are recalculated from the
       // updated elements before ceilings and rooms are cut with them.
-      ClipRoofs(Environment, PllBRoofList, false);
-      RebuildWalls(PllObjToCutList, PllCeilingList, PllSolAboveConstrLayerList, PllSolBelowIntCladdingList, PllSolAboveConstrLayerOpenList, PllSolAboveRaftersList);
-      ClipRooms(Environment, PllERoomsList, PllBearerWallList, PllCeilingList, PllBChimneyList, PllSolAboveIntCladdingAllList);
+      RecalcRoofSolids(Environment, PllBRoofList, false);
+      CutCeilingsWithRoofSolids(PllObjToCutList, PllCeilingList, PllSolAboveConstrLayerList, PllSolBelowIntCladdingList, PllSolAboveConstrLayerOpenList, PllSolAboveRaftersList);
+      CutRoomsWithRoofSolids(Environment, PllERoomsList, PllBearerWallList, PllCeilingList, PllBChimneyList, PllSolAboveIntCladdingAllList);
 
       BaseObjectCollList PllERoomCladdingsList = new BaseObjectCollList();
 
@@ -159,7 +159,7 @@ namespace Brivelin.CyAEC
           ERoom.RemoveCladding();
         }
       }
-      ClipInternalCladdings(Environment, PllERoomCladdingsList, PllCeilingList, PllRoofWindList, PllERoomsList, PllBChimneyList, PllSolAboveIntCladdingList, PllSolBelowIntCladdingAllList);
+      CutRoomCladdingsWithRoofSolids(Environment, PllERoomCladdingsList, PllCeilingList, PllRoofWindList, PllERoomsList, PllBChimneyList, PllSolAboveIntCladdingList, PllSolBelowIntCladdingAllList);
     }
 
     #endregion
