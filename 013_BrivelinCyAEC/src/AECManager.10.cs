@@ -166,7 +166,7 @@ namespace Brivelin.CyAEC
                   allRooms.Add(room);
                   // A room is kept only if one of its segments references the room itself by guid.
                   // Rooms without such a segment are treated as orphaned and removed.
-                  Wall.WallSegment segment = room.GetOneSegment(true);
+                  Elements.Wall.WallSegment segment = room.GetOneSegment(true);
                   if ((segment != null) && (segment.Reference != null))
                     {
                     if (segment.Reference.ObjectGuid == room.ObjectGuid)
@@ -260,7 +260,7 @@ namespace Brivelin.CyAEC
 
             // Each room text is attached to the first room on the same foil whose contour contains
             // the text's origin. A text that lies in no room keeps its current parent.
-            foreach (Brivelin.CyAEC.Model.BRoomText roomText in AECManager.aa)
+            foreach (Brivelin.CyAEC.Model.BRoomText roomText in environment.GetObjects(Brivelin.CyAEC.Model.ObjectSearchScope.Document, (Brivelin.CyCore.BaseObject)null, typeof(Brivelin.CyAEC.Model.BRoomText), true))
               {
               foreach (Brivelin.CyAEC.Model.BRoom room in allRooms)
                 {

@@ -115,16 +115,6 @@ namespace Brivelin.CyAEC
             }
         }
 
-        // The floors of the rooms on the wall's sides fit their openings again.
-        private static void UpdateRooms(BaseWall wall)
-        {
-            BEnvironment env = GetEnvironment(wall.Document);
-            if (env == null) return;
-            BaseObjectCollList walls = new BaseObjectCollList();
-            walls.Add(wall);
-            ClipRooms(env, walls);
-        }
-
         // Floors (rebuilt first when asked) cut by the walls, chimneys, supports and, when asked,
         // the construction layer of the roofs.
         private static void ClipFloors(BEnvironment env, BaseObjectCollList floors, BaseObjectCollList walls, BaseObjectCollList chims, BaseObjectCollList supports, BaseObjectCollList roofs, bool rebuild, bool withRoofs)

@@ -40,7 +40,7 @@ namespace Brivelin.CyAEC
 
             // Roofs, chimneys and roof windows are taken from the whole document, while supports
             // and overlapping objects are limited to the cladding's story.
-            BaseObjectCollList objColl = ObjectsOverlappingStory(pGE, Model.ObjectSearchScope.GivenObject, pStory, true);
+            BaseObjectCollList objColl = ClipCeilings(pGE, Model.ObjectSearchScope.GivenObject, pStory, true);
             BaseObjectCollList roofList = pGE.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true);
             BaseObjectCollList supports = pGE.GetObjects(ObjectSearchScope.GivenObject, pStory, typeof(BaseSupport));
             BaseObjectCollList chimneys = pGE.GetObjects(ObjectSearchScope.Document, null, typeof(BaseChimney));
@@ -48,8 +48,8 @@ namespace Brivelin.CyAEC
 
             // Ceilings are adjusted for the story geometry first, then for the cladding change
             // using the same lists.
-            AdjustCeilingsForStoryGeometryChange(pGE, roomList, objColl, roofList, supports, chimneys, true);
-            AdjustCeilingsForCladdingOrMastChange(pGE, collList, objColl, roofWindows, chimneys, supports, roofList, true);
+            ClipRooms(pGE, roomList, objColl, roofList, supports, chimneys, true);
+            ClipInternalCladdings(pGE, collList, objColl, roofWindows, chimneys, supports, roofList, true);
         }
 
         /// <summary>
@@ -186,7 +186,7 @@ namespace Brivelin.CyAEC
                     {
                         if (d.DormerProperties.SecFront.WallInfo.WallGuid == wall.ObjectGuid)
                         {
-                            if (d.DormerProperties.SecFront.WallInfo.SupportingPointType == Settings.EnumDormerHorizWallBottomProp.Chimney)
+                            if (d.DormerProperties.SecFront.WallInfo.SupportingPointType == Elements.Roof.eSupportingPoint.Column)
                             {
                                 bFirstCheck = false;
                             }
@@ -279,7 +279,7 @@ namespace Brivelin.CyAEC
                     {
                         if (d.DormerProperties.SecFront.WallInfo.WallGuid == wall.ObjectGuid)
                         {
-                            if (d.DormerProperties.SecFront.WallInfo.SupportingPointType == Settings.EnumDormerHorizWallBottomProp.Chimney)
+                            if (d.DormerProperties.SecFront.WallInfo.SupportingPointType == Elements.Roof.eSupportingPoint.Column)
                             {
                                 bFirstCheck = false;
                             }

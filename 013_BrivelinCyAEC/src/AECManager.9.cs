@@ -136,9 +136,9 @@ namespace Brivelin.CyAEC
       ClipFloors(Environment, PllBearerWallList, PllBFloorList, PllBChimneyList, PllSupportList, PllSolAboveConstrLayerList);
       // Runs after walls and bearers have been cut, so the roof solids are recalculated from the
       // updated elements before ceilings and rooms are cut with them.
-      RecalcRoofSolids(Environment, PllBRoofList, false);
-      CutCeilingsWithRoofSolids(PllObjToCutList, PllCeilingList, PllSolAboveConstrLayerList, PllSolBelowIntCladdingList, PllSolAboveConstrLayerOpenList, PllSolAboveRaftersList);
-      CutRoomsWithRoofSolids(Environment, PllERoomsList, PllBearerWallList, PllCeilingList, PllBChimneyList, PllSolAboveIntCladdingAllList);
+      ClipRoofs(Environment, PllBRoofList, false);
+      RebuildWalls(PllObjToCutList, PllCeilingList, PllSolAboveConstrLayerList, PllSolBelowIntCladdingList, PllSolAboveConstrLayerOpenList, PllSolAboveRaftersList);
+      ClipRooms(Environment, PllERoomsList, PllBearerWallList, PllCeilingList, PllBChimneyList, PllSolAboveIntCladdingAllList);
 
       BaseObjectCollList PllERoomCladdingsList = new BaseObjectCollList();
 
@@ -159,7 +159,7 @@ namespace Brivelin.CyAEC
           ERoom.RemoveCladding();
         }
       }
-      CutRoomCladdingsWithRoofSolids(Environment, PllERoomCladdingsList, PllCeilingList, PllRoofWindList, PllERoomsList, PllBChimneyList, PllSolAboveIntCladdingList, PllSolBelowIntCladdingAllList);
+      ClipInternalCladdings(Environment, PllERoomCladdingsList, PllCeilingList, PllRoofWindList, PllERoomsList, PllBChimneyList, PllSolAboveIntCladdingList, PllSolBelowIntCladdingAllList);
     }
 
     #endregion
