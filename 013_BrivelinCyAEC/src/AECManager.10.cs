@@ -260,7 +260,7 @@ namespace Brivelin.CyAEC
 
             // Each room text is attached to the first room on the same foil whose contour contains
             // the text's origin. A text that lies in no room keeps its current parent.
-            foreach (Brivelin.CyAEC.Model.BRoomText roomText in environment.GetObjects(Brivelin.CyAEC.Model.ObjectSearchScope.Document, (Brivelin.CyCore.BaseObject)null, typeof(Brivelin.CyAEC.Model.BRoomText), true))
+            foreach (Brivelin.CyAEC.Model.BRoomText roomText in AECManager.UnparentedObjects)
               {
               foreach (Brivelin.CyAEC.Model.BRoom room in allRooms)
                 {
@@ -275,6 +275,7 @@ namespace Brivelin.CyAEC
                   }
                 }
               }
+            AECManager.UnparentedObjects.Clear();
             environment.ChangedStory = null;
 
             if (environment.Terrain.TerrainObject != null)

@@ -12,6 +12,10 @@ namespace Brivelin.CyAEC
     /// </summary>
     public sealed partial class AECManager
     {
+        // Room texts that had no parent room when the document was read; after loading each joins
+        // the room whose contour holds its origin.
+        internal static BaseObjectCollList UnparentedObjects = new BaseObjectCollList();
+
         // A wall joins the layout through the wall post-processing (intersection, rooms, bearers).
         private static void InsertWall(BEnvironment env, BaseWall wall, bool performIntersection)
         {
