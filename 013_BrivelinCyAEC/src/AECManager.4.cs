@@ -158,7 +158,7 @@ namespace Brivelin.CyAEC {
                   // saved ID is still consumed.
                   if (materialList.Count > (int)innerMatIDList[innerMatIndex])
                   {
-                    wallSeg.SetInnerMat(materialList[(int)innerMatIDList[innerMatIndex]]);
+                    wallSeg.SetInnerMat((AECMaterial)materialList[(int)innerMatIDList[innerMatIndex]]);
                     if ((int)innerMatIDList[innerMatIndex] < texTransList.Count)
 	                  {
                       // The copy always goes into the last entry of the wall's current texture
@@ -236,7 +236,7 @@ namespace Brivelin.CyAEC {
 
         pWall.Move(translationVector, false);
         
-        foreach (IBaseOpening opening in pWall.Openings)
+        foreach (BaseOpening opening in pWall.Openings)
         {
           opening.Move(translationVector, false);
         }
@@ -361,7 +361,7 @@ namespace Brivelin.CyAEC {
                 {
                   if (materialList.Count > (int)innerMatIDList[innerMatIndex])
                   {
-                    wallSeg.SetInnerMat(materialList[(int)innerMatIDList[innerMatIndex]]);
+                    wallSeg.SetInnerMat((AECMaterial)materialList[(int)innerMatIDList[innerMatIndex]]);
                     if ((int)innerMatIDList[innerMatIndex] < texTransList.Count)
 	                  {
                       pWall.Props.TextureTransformList[pWall.Props.TextureTransformList.Count - 1].CopyValuesFrom(texTransList[(int)innerMatIDList[innerMatIndex]]);
@@ -426,7 +426,7 @@ namespace Brivelin.CyAEC {
       {
         BaseObjectCollList storeyBearers    = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pStory, true);
         BaseObjectCollList roofs            = pEnv.GetObjects(ObjectSearchScope.Document, null, typeof(CyAEC.Elements.BaseRoof), true);
-        AECManager.CollectWallsToClip(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Ceiling, storeyBearers, pWalls);
+        AECManager.CollectWallsToClip(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Ceiling, pEnv.GetObjects(ObjectSearchScope.GivenObject, pStory, typeof(BaseCeiling)), pWalls);
         AECManager.CollectWallsToClip(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Roof, roofs, pWalls);
 
         AECManager.ClipCeilingDelegate(pEnv, pWalls, storeyBearers, roofs, true);

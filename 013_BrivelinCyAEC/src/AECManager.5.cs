@@ -252,12 +252,14 @@ namespace Brivelin.CyAEC
             if (!m_DoClip) return;
 
             // Only wall children of the dormer are clipped; other children are skipped.
+            BaseObjectCollList walls = new BaseObjectCollList();
             foreach (AECElement element in dormer.Children)
             {
                 BaseWall wallObj = element as BaseWall;
                 if (wallObj == null) continue;
-                ClipWalls(env, wallObj, false, false);
+                walls.Add(wallObj);
             }
+            ClipCeilingDelegate(env, walls, null, env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true), false);
         }
 
         /// <summary>
@@ -269,7 +271,7 @@ namespace Brivelin.CyAEC
         private static void ClipRoofs(BEnvironment env, BaseObjectCollList roofList, bool updateGeometry)
         {
             if (roofList == null || roofList.Count == 0) return;
-            using (IBaseObjectEnumerator enumerator = roofList.GetEnumerator())
+            IIBaseObjectEnumerator enumerator = roofList.GetEnumerator();
             {
                 while (enumerator.MoveNext())
                 {
@@ -474,7 +476,7 @@ namespace Brivelin.CyAEC
             var ceilingObjList = new BaseObjectCollList(); // objects to process for ceiling
             ceilingObjList.Add(ceilingObj);
             var openingObjList = new BaseObjectCollList();
-            ClipOpenings(env, ObjectSearchScope.Document, null, ClipObjectType.Ceiling, ceilingObj, openingObjList);
+            ClipCeilings(env, ObjectSearchScope.Document, null, ClipObjectType.Ceiling, ceilingObj, openingObjList);
             var roofObjList = new BaseObjectCollList(); // objects to process for roof
             ClipRoofs(env, ObjectSearchScope.Document, null, ClipObjectType.Ceiling, ceilingObj, roofObjList);
             var chimneyObjList = new BaseObjectCollList();
