@@ -16,6 +16,8 @@ namespace Brivelin.CyAEC.Elements.Roof
 		#region Variables Definition
 
 		protected DormerBaseProperties mProperties;
+		/// <summary>The default sections of the type (Dormer.cs).</summary>
+		protected DormerShape mShape;
 
 		#endregion
 
@@ -29,6 +31,66 @@ namespace Brivelin.CyAEC.Elements.Roof
 		#endregion
 
 		#region Operations Description
+
+		/// <summary>
+		/// The type's default sections (front, left, right) with their wall infos become the
+		/// dormer's sections.
+		/// </summary>
+		internal virtual void SetDefaults()
+		{
+			mShape.CreateSections();
+			mShape.CreateWallInfos();
+			mShape.FillTemplateSections();
+		}
+
+		/// <summary>
+		/// Places the sections along the parent section's reference edge at the local position.
+		/// </summary>
+		internal virtual void UpdateLocalValues()
+		{
+			if (mProperties.ParentSection != null && mProperties.ParentSection.ReferenceEdge != null)
+				mProperties.SetReferenceEdges(mProperties.ParentSection.ReferenceEdge);
+		}
+
+		/// <summary>
+		/// The wing crease type of the dormer type; the shapes of Dormer.cs set their own, so
+		/// the base keeps them.
+		/// </summary>
+		internal virtual void SwitchDefinitions()
+		{
+		}
+
+		/// <summary>
+		/// Sets the wing crease type of the left and right sections.
+		/// </summary>
+		protected void SetWingType(eCreaseTyp typ)
+		{
+			mProperties.SecLeft.RoofCreases[0].Typ = typ;
+			mProperties.SecRight.RoofCreases[0].Typ = typ;
+		}
+
+		/// <summary>
+		/// The sideways run of a wing rising by the height L at the left section's pitch (as the
+		/// wing widths are worked out); 0 for a flat or vertical wing.
+		/// </summary>
+		internal virtual double GetDefaultValue(double L)
+		{
+			double pitch = Util.RadiansToDegrees(mProperties.SecLeft.RoofCreases[0].Pitch);
+			if (pitch <= 1 || pitch >= 89)
+				return 0;
+			return L / Util.Tan(mProperties.SecLeft.RoofCreases[0].Pitch);
+		}
+
+		/// <summary>
+		/// Axes of the walls and the sections of the roof engine through the type's shape.
+		/// </summary>
+		protected Line3 LeftWallLine(PlanePN backPlane) { return mShape.GetLeftWallLine(backPlane); }
+		protected Line3 RightWallLine(PlanePN backPlane) { return mShape.GetRightWallLine(backPlane); }
+		protected Line3 FrontWallLine(PlanePN backPlane) { return mShape.GetFrontWallLine(backPlane); }
+		protected void AddSections(GarmeZoSection parentSection, GarmeZoStyle destination, int dormerIndex)
+		{
+			mShape.AddSectionsToStyle(parentSection, destination, dormerIndex);
+		}
 
 		/// <summary>
 		/// Axis of the left wall cut by the back plane; null when the dormer has none.

@@ -681,6 +681,41 @@ namespace Brivelin.CyAEC.Elements.Stair
         }
 
         /// <summary>
+        /// Before the flights are built: the material ids are cached once here, as the flights
+        /// (derived, jn) do not look them up themselves.
+        /// </summary>
+        internal void CheckValues()
+        {
+            this.GetMaterialsIDs();
+        }
+
+        /// <summary>
+        /// A flight of a landing stair takes the values all its flights share from the whole
+        /// stair: material ids, thicknesses, width, handrails, type; its levels, steps and going
+        /// stay its own.
+        /// </summary>
+        internal void SetLocal(BaseStairProperties global)
+        {
+            this.mMatHandrailID = global.mMatHandrailID;
+            this.mMatNewelID = global.mMatNewelID;
+            this.mMatStavesID = global.mMatStavesID;
+            this.mMatStepsID = global.mMatStepsID;
+            this.mMatFlightpanelID = global.mMatFlightpanelID;
+            this.mMatCoveringID = global.mMatCoveringID;
+            this.mMatStringboardID = global.mMatStringboardID;
+            this.mStairType = global.mStairType;
+            this.mStairWidth = global.mStairWidth;
+            this.mStepShoulder = global.mStepShoulder;
+            this.mStepThickness = global.mStepThickness;
+            this.mFlightpanelThickness = global.mFlightpanelThickness;
+            this.mStringboardThickness = global.mStringboardThickness;
+            this.mDistanceStepToStringboard = global.mDistanceStepToStringboard;
+            this.mWoodenStair = global.mWoodenStair;
+            this.mHandrailLeft = global.mHandrailLeft;
+            this.mHandrailRight = global.mHandrailRight;
+        }
+
+        /// <summary>
         /// Sum of two rises and one going. Example: 2 × 0.18 + 0.28 = 0.64.
         /// </summary>
         public double GetRiseToRunRatio()

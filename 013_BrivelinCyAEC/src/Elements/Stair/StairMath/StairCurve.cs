@@ -173,6 +173,16 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             }
         }
 
+        // Parameter neu berechnen: Elemente verketten, Startpositionen und Gesamtlaenge
+        internal void Calc() {
+            LinkElements();
+            length = 0.0;
+            foreach (CurveBaseEle ele in elements) {
+                ele.SetStartX(length);
+                length = length + ele.GetElemLenght();
+            }
+        }
+
         //-------------------- Kopieren innerhalb der Klasse
 
         internal void Clone(StairCurve source) {

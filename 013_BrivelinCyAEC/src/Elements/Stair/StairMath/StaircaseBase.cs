@@ -99,6 +99,14 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			mProps = props;
 		}
 
+		/// <summary>Solids the stair model holds beside its own (the floor under the stair).</summary>
+		internal SolidCollList mAddedSolids = new SolidCollList();
+
+		public int Add(Solid solid)
+		{
+			return mAddedSolids.Add(solid);
+		}
+
 		internal virtual void L(Solid L, Solid M)
 		{
 		}

@@ -1,0 +1,25 @@
+using Brivelin.CyMath;
+using Brivelin.CyMath.Geo3D;
+using GarmeZo;
+
+namespace Brivelin.CyAEC.Elements.Roof
+{
+	/// <summary>
+	/// Hip dormer: hipped front and hipped sides.
+	/// </summary>
+	internal class ShapingHip : DormerShaping
+	{
+		internal ShapingHip(DormerBaseProperties properties) : base(properties)
+		{
+			mShape = new HippedDormerShape(properties);
+		}
+
+		internal override Line3 T(PlanePN backPlane) { return LeftWallLine(backPlane); }
+		internal override Line3 U(PlanePN backPlane) { return RightWallLine(backPlane); }
+		internal override Line3 H(PlanePN backPlane) { return FrontWallLine(backPlane); }
+		internal override void W(GarmeZoSection parentSection, GarmeZoStyle destination, int dormerIndex)
+		{
+			AddSections(parentSection, destination, dormerIndex);
+		}
+	}
+}
