@@ -262,6 +262,28 @@ namespace Brivelin.CyNcStruct
         }
 
         /// <summary>
+        /// Hängt einen Bearbeitungsknoten (Solid in Koordinaten seiner Bezugsseite) an diesen
+        /// Balken, mit dem Ursprung bei locPt auf der Seite.
+        /// </summary>
+        /// <returns>Der eingehängte Knoten, oder null.</returns>
+        public NcNode CNC_PlaceMachineOperation(NcNode operation, Vector3 locPt)
+        {
+            try
+            {
+                if (operation == null || locPt == null) return null;
+                NcPage page = new NcPage(this, operation.RefPageTyp);
+                Matrix34 toNode = Matrix34.Invert(this.ComputeGlobalMatrix());
+                operation.Movements.Add(new NcMovementMatrix(Matrix34.Translation(locPt) * page.matrix * toNode));
+                return this.AddClient(operation);
+            }
+            catch (Exception LogE)
+            {
+                Logging.Log(this, LogE.StackTrace);
+            }
+            return null;
+        }
+
+        /// <summary>
         /// Verschiebt den Knoten um matrix (nach seiner bisherigen Lage). Ohne withBeams behalten
         /// die Kindknoten ihre Lage.
         /// </summary>

@@ -155,10 +155,10 @@ namespace Brivelin.CyAEC.Elements
 
 			// The embrasure is set and the dormer registered with the section only when the
 			// properties calculate successfully; otherwise the dormer stays unattached.
-			if (DormerProperties.Calculate())
+			if (DormerProperties.InitAECObject())
 			{
 				UpdateEmbrasure(ParentSection.ReferenceEdge);
-				double sectionParentLowLevel = DormerProperties.CalcOffsetGroundfloor( 0.5 );
+				double sectionParentLowLevel = DormerProperties.Shaping.RaiseAboveParent( 0.5 );
 
 				DormerProperties.ParentSection.AddDormer( this );
 			}
@@ -175,7 +175,7 @@ namespace Brivelin.CyAEC.Elements
 				// layout behind.
 				DormerProperties.Clear();
 
-				if (!DormerProperties.Calculate())
+				if (!DormerProperties.InitAECObject())
 					return false;
 
 				UpdateEmbrasure(ParentSection.ReferenceEdge);
@@ -535,13 +535,34 @@ namespace Brivelin.CyAEC.Elements
 			UpdateEmbrasure(ParentSection.ReferenceEdge);
 		}
 
+		/// <summary>
+		/// After its roof is rebuilt the dormer lies on the foil of the roof it sits in.
+		/// </summary>
+		internal void ResetObjectFoil()
+		{
+			BaseRoof roof = ParentSection != null ? ParentSection.ParentObject as BaseRoof : null;
+			if (roof != null && roof.Foil != null)
+			{
+				objectFoil = roof.Foil;
+				objectFoilGuid = roof.FoilGuid;
+			}
+		}
+
+		/// <summary>
+		/// Before the dormer's sections go to the roof engine: its three sections are made if missing.
+		/// </summary>
+		internal void NL()
+		{
+			DormerProperties.CheckSections();
+		}
+
         /// <summary>
         /// Sets the embrasure of the dormer along the given line.
         /// </summary>
         /// <param name="line"></param>
 		private void UpdateEmbrasure(Line3 line)
 		{
-			DormerProperties.SetEmbrasure( line );
+			DormerProperties.SetReferenceEdges( line );
 		}
 
         /// <summary>

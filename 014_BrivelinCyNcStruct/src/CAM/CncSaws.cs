@@ -130,6 +130,56 @@ namespace Brivelin.CyNcStruct.CAM
             return sol;
         }
 
+        /// <summary>
+        /// Konvexes Profil am Balkenkopf (Pfettenkopf): gerundet durch einen Zylinder vom Radius
+        /// dRadius quer zum Balken, der die Stirn in halber Profilhöhe berührt; weggesägt wird,
+        /// was auf dDepth + dBackCut vor der Stirn außerhalb liegt. Seitenkoordinaten von refPage,
+        /// Ursprung locPt; RL 1: der Balken liegt in +x (Anfang), sonst in -x (Ende).
+        /// </summary>
+        public class ParaSawConvexProfile : CncBasePara
+        {
+            public double dDepth;
+            public double dRadius;
+            public double dBackCut;
+            public eRefPageTyp refPage = eRefPageTyp.BeamY_Z;
+            public int RL;
+
+            /// <returns>Der Schnittknoten (Solid in Seitenkoordinaten um locPt), oder null.</returns>
+            public NcNode New_CNC()
+            {
+                try
+                {
+                    if (dRadius <= 0.0) return null;
+                    // Mitte des Profils: der Aufrufer bemisst den Radius als Höhe weniger vier Tiefen.
+                    double zc = -(0.5 * dRadius + 2.0 * dDepth);
+                    double big = 10.0;
+                    Solid cut = new Solid();
+                    cut.Box(new Vector3(0.5 + dDepth + dBackCut, 2.0 * big, big + 1.0), 0, 0, 0);
+                    cut.Transform(new Matrix4(Matrix34.Translation(-0.5, -big, -big)));
+                    Solid round = new Solid();
+                    round.Cylinder(dRadius, 2.0 * big, 64, 0, 0, 0);
+                    round.Transform(new Matrix4(Matrix34.Translation(0.0, 0.0, -big) * Matrix34.RotationX(0.0, 1.0) * Matrix34.Translation(dRadius, 0.0, zc)));
+                    cut.Difference(round);
+                    if (RL != 1) cut.Transform(new Matrix4(Matrix34.RotationZ(-1.0, 0.0)));
+
+                    NcNode node = CncBase.New_CNC();
+                    node.Name = "ConvexProfile";
+                    node.RefPageTyp = refPage;
+                    node.Parameter.Add(new NcPara("dDepth", dDepth));
+                    node.Parameter.Add(new NcPara("dRadius", dRadius));
+                    node.Parameter.Add(new NcPara("dBackCut", dBackCut));
+                    node.Parameter.Add(new NcPara("RL", (double)RL));
+                    node.Solids.Add(new SolidFix(node, "ConvexProfile", cut));
+                    return node;
+                }
+                catch (Exception LogE)
+                {
+                    Logging.Log(null, LogE.StackTrace);
+                }
+                return null;
+            }
+        }
+
         private static NcNode AddCut(NcNode node, Solid cut)
         {
             if (cut == null) return null;

@@ -82,6 +82,14 @@ namespace Brivelin.CyAEC.Elements.Roof
 		}
 
 		/// <summary>
+		/// Lifts the sections so every crease reaches the parent roof height plus offset; the lift.
+		/// </summary>
+		internal double RaiseAboveParent(double offset)
+		{
+			return mShape.RaiseAboveParent(offset);
+		}
+
+		/// <summary>
 		/// Axes of the walls and the sections of the roof engine through the type's shape.
 		/// </summary>
 		protected Line3 LeftWallLine(PlanePN backPlane) { return mShape.GetLeftWallLine(backPlane); }
