@@ -20,6 +20,16 @@ namespace Brivelin.CyAEC.Elements.Roof
 		}
 
 		/// <summary>
+		/// The width of the placed element (as WallElementTool: 1 unless a tool knows better);
+		/// for an opening, its own width.
+		/// </summary>
+		public virtual double GetElementWidth()
+		{
+			BaseOpening opening = cursoringObject as BaseOpening;
+			return opening != null ? opening.Width : 1.0;
+		}
+
+		/// <summary>
 		/// Returns the cursoring element.
 		/// </summary>
 		public BConstructionalElement CursoringObject

@@ -1135,7 +1135,7 @@ namespace Brivelin.CyAEC.Elements.Stair
             {
                 // The name comes from a format string, not from the enum full name used in
                 // ReadDefaults, so the database may return different defaults on the two paths.
-                string matName = string.Format(Strings.StairMaterials_0_, mat);
+                string matName = string.Format(Brivelin.CyAEC.Resources.Strings.StairMaterials_0_, mat);
                 AECMaterial material = AECManager.MaterialDatabase.CreateMaterial(AECManager.MaterialDatabase.GetDefaultMaterialName(matName), false, true);
                 this.materials.Add(material);
             }

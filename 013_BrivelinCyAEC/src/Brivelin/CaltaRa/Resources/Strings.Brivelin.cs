@@ -2945,6 +2945,12 @@ namespace Brivelin.CyAEC.Resources {
             }
         }
         
+        public static string StairMaterials_0_ {
+            get {
+                return ResourceManager.GetString("StairMaterials_0_", resourceCulture);
+            }
+        }
+        
         public static string strMaterialInvalid {
             get {
                 return ResourceManager.GetString("strMaterialInvalid", resourceCulture);
