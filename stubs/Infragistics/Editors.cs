@@ -53,7 +53,6 @@ namespace Infragistics.Win.UltraWinEditors
         public ScrollBars Scrollbars { get { return ScrollBars; } set { ScrollBars = value; } }
         public void BeginInit() { }
         public void EndInit() { }
-        public ScrollBars Scrollbars { get { return ScrollBars; } set { ScrollBars = value; } }
         public event EventHandler ValueChanged;
         public object Value { get { return Text; } set { Text = Convert.ToString(value); } }
         protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); ValueChanged?.Invoke(this, e); }
@@ -251,7 +250,6 @@ namespace Infragistics.Win.UltraWinEditors
         public void EndInit() { }
         public new ComboEditorItems Items { get; }
         public ImageList ImageList { get; set; }
-        public EmbeddableElementDisplayStyle DisplayStyle { get; set; }
         public Color ImageTransparentColor { get; set; }
         public new DropDownStyle DropDownStyle
         {

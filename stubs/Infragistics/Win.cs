@@ -11,7 +11,6 @@ namespace Infragistics.Win
     public enum UIElementBorderStyle { Default, None, Solid, Inset, InsetSoft, Raised, RaisedSoft, Rounded1, Rounded4, RoundedSolid, Dotted, Dashed, TwoColor, Rounded4Thick }
     public enum ScaleImage { Never, OnlyWhenNeeded, Always }
     public enum ToolTipDisplayStyle { Default, Standard, BalloonTip, Office2007 }
-    public enum EmbeddableElementDisplayStyle { Default, Standard, Office2007 }
     public enum ToolTipImage { Default, None, Info, Warning, Error, Custom }
     public enum HAlign { Default, Left, Center, Right }
     public enum EmbeddableElementDisplayStyle { Default, Standard, Office2000, OfficeXP, Office2003, VisualStudio2005, Office2007, WindowsVista, ScenicRibbon, Office2010, Office2013 }
