@@ -76,7 +76,7 @@ namespace Brivelin.PrilaZo.Globalization
 			{
 				// A timeout of -1 waits without limit; the true argument exits the synchronization
 				// context before the wait.
-				if ( !dictionaryMutex.WaitOne( -1, true ) )
+				if ( !dictionaryMutex.WaitOne( -1, false ) )
 				{
 					return;
 				}
@@ -199,7 +199,7 @@ namespace Brivelin.PrilaZo.Globalization
 			}
 			try
 			{
-				if ( !dictionaryMutex.WaitOne( -1 , true ) )
+				if ( !dictionaryMutex.WaitOne( -1 , false ) )
 				{
 					return;
 				}
@@ -292,7 +292,7 @@ namespace Brivelin.PrilaZo.Globalization
 			}
 			try
 			{
-				if ( !dictionaryMutex.WaitOne( -1 , true ) )
+				if ( !dictionaryMutex.WaitOne( -1 , false ) )
 				{
 					return;
 				}
@@ -373,7 +373,7 @@ namespace Brivelin.PrilaZo.Globalization
 			// remove all occurrences of entryGuid
 			try
 			{
-				if ( !dictionaryMutex.WaitOne( -1 , true ) )
+				if ( !dictionaryMutex.WaitOne( -1 , false ) )
 				{
 					return;
 				}
@@ -398,7 +398,7 @@ namespace Brivelin.PrilaZo.Globalization
 			// remove all occurrences of entryCultureLCID
 			try
 			{
-				if ( !dictionaryMutex.WaitOne( -1 , true ) )
+				if ( !dictionaryMutex.WaitOne( -1 , false ) )
 				{
 					return;
 				}
@@ -463,7 +463,7 @@ namespace Brivelin.PrilaZo.Globalization
 		{
 			try
 			{
-				if ( !dictionaryMutex.WaitOne( -1 , true ) )
+				if ( !dictionaryMutex.WaitOne( -1 , false ) )
 				{
 					return null;
 				}
@@ -574,7 +574,7 @@ namespace Brivelin.PrilaZo.Globalization
 		{
 			try
 			{
-				if ( !dictionaryMutex.WaitOne( -1 , true ) )
+				if ( !dictionaryMutex.WaitOne( -1 , false ) )
 				{
 					return null;
 				}
@@ -613,7 +613,7 @@ namespace Brivelin.PrilaZo.Globalization
 		{
 			try
 			{
-				if ( !dictionaryMutex.WaitOne( -1 , true ) )
+				if ( !dictionaryMutex.WaitOne( -1 , false ) )
 				{
 					return null;
 				}
@@ -664,7 +664,7 @@ namespace Brivelin.PrilaZo.Globalization
 			}
 			try
 			{
-				if ( !dictionaryMutex.WaitOne( -1 , true ) )
+				if ( !dictionaryMutex.WaitOne( -1 , false ) )
 				{
 					return null;
 				}
