@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Runtime.Serialization;
 
 namespace Brivelin.CyGUI.Base
 {
@@ -22,6 +23,17 @@ namespace Brivelin.CyGUI.Base
 		{
 			get { return owner; }
 		}
+
+		/// <summary>
+		/// The raw data of data objects a loader could not read, kept with the list; null while
+		/// there are none.
+		/// </summary>
+		public ArrayList DataBlackBox
+		{
+			get { return dataBlackBox; }
+		}
+		[OptionalField]
+		private ArrayList dataBlackBox;
 
 		/// <summary>
 		/// The first data object of the given type (or derived from it), or null.

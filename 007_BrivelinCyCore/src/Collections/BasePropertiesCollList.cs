@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Runtime.Serialization;
 using System.Windows.Forms;
 
 using Brivelin.CyGUI.Base;
@@ -33,6 +34,17 @@ namespace Brivelin.CyCore.Collections
 		{
 			get { return owner; }
 		}
+
+		/// <summary>
+		/// The raw data (byte[] each) of property objects a loader could not read, kept with the
+		/// list; null while there are none.
+		/// </summary>
+		public ArrayList PropertiesBlackBox
+		{
+			get { return propertiesBlackBox; }
+		}
+		[OptionalField]
+		private ArrayList propertiesBlackBox;
 
 		public new BaseProperties this[int index]
 		{
