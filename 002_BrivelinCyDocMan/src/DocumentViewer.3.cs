@@ -67,7 +67,7 @@ namespace Brivelin.CyDocMan
 			else
 			{
 				Application.ActiveViewMap.ActiveFoil = BFoil;
-				Application.ActiveViewMap.UpdateView( ViewUpdateReason.FoilChange, null );
+				Application.ActiveViewMap.UpdateView( ViewUpdateReason.InvalidateView, null );
 			}
 		}
 
@@ -121,7 +121,7 @@ namespace Brivelin.CyDocMan
 				}
 
 				// Activates the new view and the document node associated :
-				UltraTreeNode node = FindTreeNode( view.Document );
+				UltraTreeNode node = FindDocument( view.Document );
 				Application.ActivateView( view );
 
 				// Selects the active foil of the new active document in the new environment :
@@ -150,7 +150,7 @@ namespace Brivelin.CyDocMan
                 }
 
                 // Highlights the active document node :
-                UltraTreeNode node = FindTreeNode( building.Document );
+                UltraTreeNode node = FindDocument( building.Document );
                 DocumentViewer.SelectCassette( null, node );
 
                 return;
@@ -172,7 +172,7 @@ namespace Brivelin.CyDocMan
                 }
 
                 // Highlights the active document node :
-                UltraTreeNode node = FindTreeNode( story.Document );
+                UltraTreeNode node = FindDocument( story.Document );
                 DocumentViewer.SelectCassette( null, node );
 
                 return;
@@ -203,7 +203,7 @@ namespace Brivelin.CyDocMan
                 }
 
                 // Highlights the active document node :
-                UltraTreeNode node = FindTreeNode( foil.Document );
+                UltraTreeNode node = FindDocument( foil.Document );
                 DocumentViewer.SelectCassette( null, node );
 
                 return;
@@ -226,7 +226,7 @@ namespace Brivelin.CyDocMan
                 building.CurrentApartment = apartment;
 
                 // Highlights the active document node :
-                UltraTreeNode node = FindTreeNode( apartment.Document );
+                UltraTreeNode node = FindDocument( apartment.Document );
                 DocumentViewer.SelectCassette( null, node );
             }
             return;
@@ -408,7 +408,7 @@ namespace Brivelin.CyDocMan
 					newBuilding, storyProperties,
 					newBuilding.Props.BaseLevel, true );
 				document.Insert( (BaseObject) firstStory, environment.Foil,
-					Document.UndoMode.NotUndoable );
+					Document.UndoMode.None );
 
 				environment.AddBuilding( newBuilding );
 				newBuilding.AddStory( firstStory );
@@ -422,7 +422,7 @@ namespace Brivelin.CyDocMan
 				}
 
 				// Updates the tree
-				this.updateTreeByNode( document );
+				this.UpdateDocumentNode( document );
 			}
 			return;
 		}
@@ -547,7 +547,7 @@ namespace Brivelin.CyDocMan
 					view.ViewMap.ActiveFoil = building.CurrentStory.CurrentFoil;
 				}
 
-				this.updateTreeByNode( building.Document );
+				this.UpdateDocumentNode( building.Document );
 
 				// Enables all disabled views (MAC-3814):
 				if ( viewMansEnabled == true )
@@ -584,7 +584,7 @@ namespace Brivelin.CyDocMan
                 // becomes the current apartment.
                 building.CurrentApartment = building.Apartments[building.Apartments.Count - 1];
 
-                this.updateTreeByNode( building.Document );
+                this.UpdateDocumentNode( building.Document );
 
 				return;
 			}
@@ -620,7 +620,7 @@ namespace Brivelin.CyDocMan
 				}
 
 				// BFoil must be added to the document in order to be activated :
-				story.Document.Insert( newFoil, null, Document.UndoMode.Undoable );
+				story.Document.Insert( newFoil, null, Document.UndoMode.CreateItem );
 				story.AddFoil( newFoil );
 				( story.Parent as BBuilding ).CurrentStory = story;
 
@@ -630,7 +630,7 @@ namespace Brivelin.CyDocMan
 				}
 
 				// Updates the tree
-				this.updateTreeByNode( story.Document );
+				this.UpdateDocumentNode( story.Document );
 			}
 		}
 
@@ -700,8 +700,8 @@ namespace Brivelin.CyDocMan
 				p_node.Parent.Nodes.Remove( p_node );
 
 				// Elimine le building de l'environment
-                environment.RemoveBuilding( building, Document.UndoMode.Undoable );
-				updateTreeByNode( environment.Document );
+                environment.RemoveBuilding( building, Document.UndoMode.CreateItem );
+				UpdateDocumentNode( environment.Document );
 			}
 			else if ( p_node.Tag is BStory )
 			{
@@ -723,7 +723,7 @@ namespace Brivelin.CyDocMan
 				// Elimine l'etage du building
 				building.RemoveStory( story, false );
 				building.Document.Remove( story );
-				updateTreeByNode( building.Document );
+				UpdateDocumentNode( building.Document );
 
                 BEnvironment environment = building.Parent as BEnvironment;
                 if ( environment != null )
@@ -788,7 +788,7 @@ namespace Brivelin.CyDocMan
 
                 // Update the tree
                 p_node.Parent.Nodes.Remove(p_node);
-                updateTreeByNode( building.Document );
+                UpdateDocumentNode( building.Document );
             }
             else if ( ( p_node.Tag as BFoil ) != null || ( p_node.Tag as BFoilAEC ) != null )
             {
@@ -814,9 +814,9 @@ namespace Brivelin.CyDocMan
 					parentNode.Nodes.Remove( p_node );
 
 					// Suppress the foil from the document :
-					story.RemoveFoil( foil, false, Document.UndoMode.Undoable );
+					story.RemoveFoil( foil, false, Document.UndoMode.CreateItem );
 					story.Document.Remove( foil );
-					updateTreeByNode( story.Document );
+					UpdateDocumentNode( story.Document );
 				}
             }
         }

@@ -8,6 +8,7 @@ using Infragistics.Win.UltraWinTree;
 using Infragistics.Win.UltraWinToolbars;
 using Brivelin.CyCore;
 using Brivelin.CyCore.UndoRedo;
+using Settings = Brivelin.CyCore.Settings;
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Model;
 using Application = Brivelin.CyCore.Application;
@@ -212,7 +213,7 @@ namespace Brivelin.CyDocMan
 			}
 
 			// Add new story or swithing story
-			if (EventArgsL.Description == BaseObjectEventDescription.EO_Add)
+			if (EventArgsL.Description == BaseObjectEventDescription.ObjectDocInserted)
 			{
 				// Refresh nodes for a new building, story or foil.
 				if (EventArgsL.Sender is BBuilding || EventArgsL.Sender is BStory || EventArgsL.Sender.GetType().IsSubclassOf(typeof(BFoil)))
@@ -259,7 +260,7 @@ namespace Brivelin.CyDocMan
 				}
 			}
 			// Modify/changes type one document/story/building object.
-			else if (EventArgsL.Description == BaseObjectEventDescription.EO_Modified)
+			else if (EventArgsL.Description == BaseObjectEventDescription.ObjectChanged)
 			{
 				// Change view case.
 				if (EventArgsL.Sender is BView)
@@ -361,7 +362,7 @@ namespace Brivelin.CyDocMan
 				}
 			}
 			// Delete an object.
-			else if (EventArgsL.Description == BaseObjectEventDescription.EO_Delete)
+			else if (EventArgsL.Description == BaseObjectEventDescription.ObjectDeleted)
 			{
 				// Deleting building.
 				if (EventArgsL.Sender is BBuilding)
@@ -425,7 +426,7 @@ namespace Brivelin.CyDocMan
 				}
 			}
 			// Undo change.
-			else if (EventArgsL.Description == BaseObjectEventDescription.EO_UndoAdd)
+			else if (EventArgsL.Description == BaseObjectEventDescription.ObjectUndoInserted)
 			{
 				// Undoing add a building.
 				if (EventArgsL.Sender is BBuilding)
@@ -814,7 +815,7 @@ namespace Brivelin.CyDocMan
 					string viewNameL = viewL.ViewMap.ViewFoil.ViewName;
 					string newViewNameL = e.TreeNode.Text + Document.docNameViewNameSeperator + viewNameL;
 					viewL.ViewName = newViewNameL;
-					viewL.ViewMap.UpdateView(ViewUpdateReason.VE_Custom, viewL.ViewMap);
+					viewL.ViewMap.UpdateView(ViewUpdateReason.InvalidateView, viewL.ViewMap);
 				}
 				Application.MDIParent.UpdateTitleBar();
 
@@ -834,7 +835,7 @@ namespace Brivelin.CyDocMan
 				// that is already in progress.
 				if (DocumentL.DocUndoManager.CurrentEntry == null)
 				{
-					DocumentL.DocUndoManager.AddOneEntry(UndoManager.UndoType.UE_Property, BViewL);
+					DocumentL.DocUndoManager.AddOneEntry(UndoManager.UndoType.Changed, BViewL);
 				}
 
 				// Set view name
@@ -859,7 +860,7 @@ namespace Brivelin.CyDocMan
 
 				BViewL.ViewName = newViewName;
 				ViewL.ViewName = e.TreeNode.Text;
-				ViewL.ViewMap.UpdateView(ViewUpdateReason.VE_Custom, ViewL.ViewMap);
+				ViewL.ViewMap.UpdateView(ViewUpdateReason.InvalidateView, ViewL.ViewMap);
 
 				// Refresh all nodes.
 				UpdateDocumentNode(DocumentL);
@@ -887,7 +888,7 @@ namespace Brivelin.CyDocMan
 				{
 					if (foilL.Document.DocUndoManager.CurrentEntry == null)
 					{
-						foilL.Document.DocUndoManager.AddOneEntry(UndoManager.UndoType.UE_Property, foilL);
+						foilL.Document.DocUndoManager.AddOneEntry(UndoManager.UndoType.Changed, foilL);
 					}
 
 					foilL.Name = e.TreeNode.Text;

@@ -3,6 +3,8 @@ using System.Collections;
 using System.Drawing;
 using System.Windows.Forms;
 using Brivelin.CyCore;
+using Brivelin.CyCore.Collections;
+using Settings = Brivelin.CyCore.Settings;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.PlugIn;
 using Brivelin.CyCore.Tools;
@@ -126,7 +128,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			// Tool 1
 			ToolsData tool = new ToolsData(ResourceHelper.GetGuid("Points"));
 			tool.ToolName = ResourceHelper.GetString("Points");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetPoint;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -138,7 +140,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 1
 			ToolsData toolSub = new ToolsData(ResourceHelper.GetGuid("PointAddElement"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("PointAddElement");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetPencilPoint;
@@ -154,7 +156,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			// Tool 1
 			tool = new ToolsData(ResourceHelper.GetGuid("Lines"));
 			tool.ToolName = ResourceHelper.GetString("Lines");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetLine;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -163,7 +165,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("LineConnected"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("LineConnected");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetPencilLine;
@@ -179,7 +181,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			// Tool 2
 			tool = new ToolsData(ResourceHelper.GetGuid("Circle"));
 			tool.ToolName = ResourceHelper.GetString("Circle");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetCicle;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -188,7 +190,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 1
 			toolSub = new ToolsData(ResourceHelper.GetGuid("CircleCenterRadius"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("CircleCenterRadius");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetCircleCenterRadius;
@@ -197,7 +199,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 2
 			toolSub = new ToolsData(ResourceHelper.GetGuid("CircleCenterDiameter"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("CircleCenterDiameter");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetCircleCenterDiameter;
@@ -206,7 +208,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 3
 			toolSub = new ToolsData(ResourceHelper.GetGuid("CircleDiameter"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("CircleDiameter");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetCircleDiameter;
@@ -214,13 +216,13 @@ namespace Brivelin.PlugIns.Graphics2D
 			idOfSubTool = tool.SubOrHowTools.Add(toolSub);
 
 			// Kreis-Properties registrieren
-			Filled2DProperties fp = new Filled2DProperties(typeof(BaseCircle), 0, Filled2DType.FILLED_CIRCLE);
+			Filled2DProperties fp = new Filled2DProperties(typeof(BaseCircle), 0, Filled2DType.Circle);
 			plugInHost.RegisterBasePropertiesObject(fp);
 
 			// Tool 3
 			tool = new ToolsData(ResourceHelper.GetGuid("Rect"));
 			tool.ToolName = ResourceHelper.GetString("Rect");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetRect;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -229,7 +231,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("RectCenterWidthHeight"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("RectCenterWidthHeight");
 			toolSub.ToolTipText = toolSub.ToolName;
 			// The "RectCenterWidthHeight" entry uses the Radius icon and calls AddRectClick, which
@@ -241,7 +243,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("RectLowerLeftUpperRigth"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("RectLowerLeftUpperRigth");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetAngle;
@@ -251,13 +253,13 @@ namespace Brivelin.PlugIns.Graphics2D
 			int idOfSubSubTool = tool.SubOrHowTools.Add(toolSub);
 
 			// Rechteck-Properties registrieren
-			Filled2DProperties fp2 = new Filled2DProperties(typeof(BaseRect), 0, Filled2DType.FILLED_RECT);
+			Filled2DProperties fp2 = new Filled2DProperties(typeof(BaseRect), 0, Filled2DType.Rect);
 			plugInHost.RegisterBasePropertiesObject(fp2);
 
 			// Tool 4
 			tool = new ToolsData(ResourceHelper.GetGuid("Ellipse"));
 			tool.ToolName = ResourceHelper.GetString("Ellipse");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetSurface;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -266,7 +268,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 1
 			toolSub = new ToolsData(ResourceHelper.GetGuid("EllipseCenterRadius"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("EllipseCenterRadius");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetEllipseCenterRadius;
@@ -275,7 +277,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 2
 			toolSub = new ToolsData(ResourceHelper.GetGuid("EllipseCenterDiameter"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("EllipseCenterDiameter");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetEllipseCenterDiameter;
@@ -284,7 +286,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 3
 			toolSub = new ToolsData(ResourceHelper.GetGuid("EllipseDiameter"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("EllipseDiameter");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetEllipseDiameter;
@@ -292,13 +294,13 @@ namespace Brivelin.PlugIns.Graphics2D
 			idOfSubTool = tool.SubOrHowTools.Add(toolSub);
 
 			// Ellipsen-Properties registrieren
-			Filled2DProperties fp5 = new Filled2DProperties(typeof(BaseEllipse), 0, Filled2DType.FILLED_ELLIPSE);
+			Filled2DProperties fp5 = new Filled2DProperties(typeof(BaseEllipse), 0, Filled2DType.Ellipse);
 			plugInHost.RegisterBasePropertiesObject(fp5);
 
 			// Tool 5
 			tool = new ToolsData(ResourceHelper.GetGuid("Arc"));
 			tool.ToolName = ResourceHelper.GetString("Arc");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetArc;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -307,7 +309,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("ArcCenterRadiusAngle"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("ArcCenterRadiusAngle");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetArcCenterRadius;
@@ -316,7 +318,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("Arc3Points"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("Arc3Points");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetArc3Points;
@@ -325,7 +327,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("CubicArc"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("CubicArc");
 			toolSub.ToolTipText = toolSub.ToolName;
 			// Cubic arc uses the icon loaded from "ArcBezier.bmp", stored under
@@ -335,13 +337,13 @@ namespace Brivelin.PlugIns.Graphics2D
 			idOfSubTool = tool.SubOrHowTools.Add(toolSub);
 
 			// Bogen-Properties registrieren
-			Filled2DProperties fp6 = new Filled2DProperties(typeof(BaseArc), 0, Filled2DType.FILLED_ARC);
+			Filled2DProperties fp6 = new Filled2DProperties(typeof(BaseArc), 0, Filled2DType.Arc);
 			plugInHost.RegisterBasePropertiesObject(fp6);
 
 			// Tool 6
 			tool = new ToolsData(ResourceHelper.GetGuid("Polygon"));
 			tool.ToolName = ResourceHelper.GetString("Polygon");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetPolygon;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -350,7 +352,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("PolyLine"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("PolyLine");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetPolyLine;
@@ -359,7 +361,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool
 			toolSub = new ToolsData(ResourceHelper.GetGuid("PolygonClosed"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("PolygonClosed");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetFilledPolygon;
@@ -367,13 +369,13 @@ namespace Brivelin.PlugIns.Graphics2D
 			idOfSubTool = tool.SubOrHowTools.Add(toolSub);
 
 			// Polygon-Properties registrieren
-			Filled2DProperties fp7 = new Filled2DProperties(typeof(BasePoly), 0, Filled2DType.FILLED_POLY);
+			Filled2DProperties fp7 = new Filled2DProperties(typeof(BasePoly), 0, Filled2DType.Poly);
 			plugInHost.RegisterBasePropertiesObject(fp7);
 
 			// Tool 7
 			tool = new ToolsData(ResourceHelper.GetGuid("Picture"));
 			tool.ToolName = ResourceHelper.GetString("Picture");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexSetImage;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -382,7 +384,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 1
 			toolSub = new ToolsData(ResourceHelper.GetGuid("ImageInsertRectClickedWindow"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("ImageInsertRectClickedWindow");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetImageRect;
@@ -391,7 +393,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 2
 			toolSub = new ToolsData(ResourceHelper.GetGuid("ImageInsertRectScreen"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("ImageInsertRectScreen");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetImageRectCorners;
@@ -399,13 +401,13 @@ namespace Brivelin.PlugIns.Graphics2D
 			tool.SubOrHowTools.Add(toolSub);
 
 			// Bild-Properties registrieren
-			Image2DProperties imgp = new Image2DProperties(typeof(BaseImage), 0, Filled2DType.FILLED_RECT);
+			Image2DProperties imgp = new Image2DProperties(typeof(BaseImage), 0, Filled2DType.Rect);
 			plugInHost.RegisterBasePropertiesObject(imgp);
 
 			// Tool 8
 			tool = new ToolsData(new Guid("B7E5F480-6C48-4424-86A7-C3EC2DD5A2E1"));
 			tool.ToolName = ResourceHelper.GetString("Insulation");
-			tool.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			tool.ToolType = ToolsData.TypeOfTool.PopupButton;
 			tool.ToolImageIndex = iMenuIndexInsulationTape;
 			tool.ToolTipText = tool.ToolName;
 			tool.SubOrHowTools = new ToolsDataList();
@@ -416,7 +418,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 1
 			toolSub = new ToolsData(new Guid("AA09DBD0-D1B2-4afb-942D-7F80E02A75FC"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("InsulationTape");
 			toolSub.ToolTipText = toolSub.ToolName;
 			// The insulation tape entry reuses the plain line icon, and the insulation rect entry
@@ -427,7 +429,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 2
 			toolSub = new ToolsData(new Guid("ADC01DA0-36A1-454e-98DA-0334E31CB475"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("InsulationRect");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexSetAngle;
@@ -436,7 +438,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Pop-up-Tool 3
 			toolSub = new ToolsData(new Guid("72DFB4A1-359F-423e-9674-BB6D2F3659E0"));
-			toolSub.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("InsulationTrapezoidalLine");
 			toolSub.ToolTipText = toolSub.ToolName;
 			toolSub.ToolImageIndex = iMenuIndexInsulationTrapez;
@@ -452,7 +454,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
 			// Tool 9
 			ToolsData toolp = new ToolsData(new Guid("95E197C7-73B2-4fb8-8D04-FA65C1EA6576"));
-			toolp.ToolType = ToolsData.TypeOfTool.typeOfToolButtonPopup;
+			toolp.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolp.ToolName = ResourceHelper.GetString("WindArrow");
 			toolp.ToolTipText = toolp.ToolName;
 			toolp.ToolImageIndex = iMenuIndexSetLineSeperate;
@@ -486,18 +488,18 @@ namespace Brivelin.PlugIns.Graphics2D
 			try
 			{
 				// Tool-Bars mit entsprechenden Werkzeugen einrichten
-				Settings.ToolBarSettings.StandardBar.grid = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.StandardBar.snap = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.StandardBar.showLineWidth = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.StandardBar.showGuides = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.WindowsBar.tabbedMDI = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.WindowsBar.mdiLayoutCascade = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.WindowsBar.mdiLayoutHorizontalTile = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.WindowsBar.mdiLayoutVerticalTile = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.WindowsBar.savePicture = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.WindowsBar.graphicsView = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.ModificationBar.modificationCategories = Settings.eToolBarSetting.eToolMenu;
-				Settings.ToolBarSettings.MainMenu.SettingsMenu.customHatchEdit = Settings.eToolBarSetting.eToolMenu;
+				Settings.ToolBarSettings.StandardBar.grid = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.StandardBar.snap = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.StandardBar.showLineWidth = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.StandardBar.showGuides = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.WindowsBar.tabbedMDI = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.WindowsBar.mdiLayoutCascade = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.WindowsBar.mdiLayoutHorizontalTile = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.WindowsBar.mdiLayoutVerticalTile = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.WindowsBar.savePicture = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.WindowsBar.graphicsView = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.ModificationBar.modificationCategories = Settings.eToolBarSetting.visible;
+				Settings.ToolBarSettings.MainMenu.SettingsMenu.customHatchEdit = Settings.eToolBarSetting.visible;
 			}
 			catch (Exception e)
 			{
@@ -627,7 +629,7 @@ namespace Brivelin.PlugIns.Graphics2D
 					new ToolLineSeperate(iv.Document,
 								 iv.ActiveFoil,
 								 OBERFLAECHE,
-								 null, Tool.ExclusiveMode.None);
+								 null, Tool.ExclusiveMode.Exclusive);
 				whlpr.statusText = OBERFLAECHE;
 
 				// ... und Tool dem Stack hinzufügen
@@ -709,7 +711,7 @@ namespace Brivelin.PlugIns.Graphics2D
 								new LineTool(iv.Document,
 											 iv.ActiveFoil,
 											 ResourceHelper.GetString("Linie"),
-											 null, Tool.ExclusiveMode.None);
+											 null, Tool.ExclusiveMode.Exclusive);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -738,8 +740,8 @@ namespace Brivelin.PlugIns.Graphics2D
 							new CircleTool(iv.Document,
 										   iv.ActiveFoil,
 										   ResourceHelper.GetString("Circle"),
-										   null, Tool.ExclusiveMode.None, 2,
-										   ToolCircle.CircleType.CenterRadius, false);
+										   null, Tool.ExclusiveMode.Exclusive, 2,
+										   ToolCircle.CircleType.TwoPointsRadius, false);
 
 						iv.Document.ToolStack.Push(whlpr, true);
 					}
@@ -768,8 +770,8 @@ namespace Brivelin.PlugIns.Graphics2D
 							new CircleTool(iv.Document,
 										   iv.ActiveFoil,
 										   ResourceHelper.GetString("Circle"),
-										   null, Tool.ExclusiveMode.None, 2,
-										   ToolCircle.CircleType.CenterDiameter, false);
+										   null, Tool.ExclusiveMode.Exclusive, 2,
+										   ToolCircle.CircleType.TwoPointsDiameter, false);
 						iv.Document.ToolStack.Push(whlpr, true);
 					}
 				}
@@ -798,8 +800,8 @@ namespace Brivelin.PlugIns.Graphics2D
 							Tool whlpr =
 								new CircleTool(iv.Document, iv.ActiveFoil,
 											   ResourceHelper.GetString("Circle"),
-											   null, Tool.ExclusiveMode.None, 3,
-											   ToolCircle.CircleType.Diameter, false);
+											   null, Tool.ExclusiveMode.Exclusive, 3,
+											   ToolCircle.CircleType.ThreePoints, false);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -830,8 +832,8 @@ namespace Brivelin.PlugIns.Graphics2D
 								new ArcTool(iv.Document,
 											iv.ActiveFoil,
 											ResourceHelper.GetString("Arc"),
-											null, Tool.ExclusiveMode.None, 3,
-											ToolArc.ArcType.CenterRadius);
+											null, Tool.ExclusiveMode.Exclusive, 3,
+											ToolArc.ArcType.ThreePointsRadius);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -862,7 +864,7 @@ namespace Brivelin.PlugIns.Graphics2D
 								new ArcTool(iv.Document,
 											iv.ActiveFoil,
 											ResourceHelper.GetString("Arc"),
-											null, Tool.ExclusiveMode.None, 3,
+											null, Tool.ExclusiveMode.Exclusive, 3,
 											ToolArc.ArcType.ThreePoints);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
@@ -894,8 +896,8 @@ namespace Brivelin.PlugIns.Graphics2D
 								new ArcTool(iv.Document,
 											iv.ActiveFoil,
 											ResourceHelper.GetString("Arc"),
-											null, Tool.ExclusiveMode.None, 3,
-											ToolArc.ArcType.Cubic);
+											null, Tool.ExclusiveMode.Exclusive, 3,
+											ToolArc.ArcType.ThreePointsDiameter);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -925,7 +927,7 @@ namespace Brivelin.PlugIns.Graphics2D
 								new PolyTool(iv.Document,
 											 iv.ActiveFoil,
 											 ResourceHelper.GetString("PolygoneLine"),
-											 ToolPolygon.PolyType.PolyLine);
+											 ToolPolygon.PolyType.Open);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -956,7 +958,7 @@ namespace Brivelin.PlugIns.Graphics2D
 								new PolyTool(iv.Document,
 											 iv.ActiveFoil,
 											 ResourceHelper.GetString("PolygoneLine"),
-											 ToolPolygon.PolyType.Polygon);
+											 ToolPolygon.PolyType.Closed);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -986,7 +988,7 @@ namespace Brivelin.PlugIns.Graphics2D
 							Tool whlpr =
 								new RectTool(iv.Document, iv.ActiveFoil,
 											 ResourceHelper.GetString("Rect"), 3,
-											 ToolRectangle.RectType.CenterWidthHeight);
+											 ToolRectangle.RectType.ThreePoints);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -1013,7 +1015,7 @@ namespace Brivelin.PlugIns.Graphics2D
 						Tool whlpr =
 							new RectTool(iv.Document, iv.ActiveFoil,
 										 ResourceHelper.GetString("Rect"), 2,
-										 ToolRectangle.RectType.Corners);
+										 ToolRectangle.RectType.TwoPoints);
 						iv.Document.ToolStack.Push(whlpr, true);
 					}
 				}
@@ -1041,8 +1043,8 @@ namespace Brivelin.PlugIns.Graphics2D
 							new EllipseTool(iv.Document,
 											iv.ActiveFoil,
 											ResourceHelper.GetString("EditEllipse"),
-											null, Tool.ExclusiveMode.None, 2,
-											ToolEllipse.EllipseType.CenterRadius, false);
+											null, Tool.ExclusiveMode.Exclusive, 2,
+											ToolEllipse.EllipseType.TwoPointsRadius, false);
 						iv.Document.ToolStack.Push(whlpr, true);
 					}
 				}
@@ -1072,8 +1074,8 @@ namespace Brivelin.PlugIns.Graphics2D
 								new EllipseTool(iv.Document,
 												iv.ActiveFoil,
 												ResourceHelper.GetString("EditEllipse"),
-												null, Tool.ExclusiveMode.None, 2,
-												ToolEllipse.EllipseType.CenterDiameter, false);
+												null, Tool.ExclusiveMode.Exclusive, 2,
+												ToolEllipse.EllipseType.TwoPointsDiameter, false);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -1104,8 +1106,8 @@ namespace Brivelin.PlugIns.Graphics2D
 								new EllipseTool(iv.Document,
 												iv.ActiveFoil,
 												ResourceHelper.GetString("EditEllipse"),
-												null, Tool.ExclusiveMode.None, 3,
-												ToolEllipse.EllipseType.Diameter, false);
+												null, Tool.ExclusiveMode.Exclusive, 3,
+												ToolEllipse.EllipseType.ThreePoints, false);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -1137,7 +1139,7 @@ namespace Brivelin.PlugIns.Graphics2D
 							// imageRect
 							whlpr = new ImageTool(iv.Document, iv.ActiveFoil,
 												  ResourceHelper.GetString("Rect"), 2,
-												  ToolRectangle.RectType.Corners);
+												  ToolRectangle.RectType.TwoPoints);
 							if (whlpr.GetFileName())
 							{
 								iv.Document.ToolStack.Push(whlpr, true);
@@ -1171,7 +1173,7 @@ namespace Brivelin.PlugIns.Graphics2D
 							whlpr = new ImageTool(iv.Document,
 												  iv.ActiveFoil,
 												  ResourceHelper.GetString("Rect"), 3,
-												  ToolRectangle.RectType.CenterWidthHeight);
+												  ToolRectangle.RectType.ThreePoints);
 							if (whlpr.GetFileName())
 							{
 								iv.Document.ToolStack.Push(whlpr, true);
@@ -1204,7 +1206,7 @@ namespace Brivelin.PlugIns.Graphics2D
 								new InsulationLineTool(iv.Document,
 												iv.ActiveFoil,
 												ResourceHelper.GetString("Insulation"),
-												null, Tool.ExclusiveMode.None);
+												null, Tool.ExclusiveMode.Exclusive);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}
@@ -1234,7 +1236,7 @@ namespace Brivelin.PlugIns.Graphics2D
 								new InsulationRectTool(iv.Document,
 												iv.ActiveFoil,
 												ResourceHelper.GetString("Insulation"), 3,
-												ToolRectangle.RectType.CenterWidthHeight);
+												ToolRectangle.RectType.ThreePoints);
 							iv.Document.ToolStack.Push(whlpr, true);
 						}
 					}

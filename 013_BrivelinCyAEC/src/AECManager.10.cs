@@ -105,7 +105,7 @@ namespace Brivelin.CyAEC
             }
           // The previous state is kept so that the finally block restores it even if cleanup
           // throws.
-          bool previousState = AECManager.L(environment);
+          bool previousState = environment.RebuildMode;
           try
             {
 
@@ -166,7 +166,7 @@ namespace Brivelin.CyAEC
                   allRooms.Add(room);
                   // A room is kept only if one of its segments references the room itself by guid.
                   // Rooms without such a segment are treated as orphaned and removed.
-                  Wall.WallSegment segment = room.GetOneSegment(true);
+                  Elements.Wall.WallSegment segment = room.GetOneSegment(true);
                   if ((segment != null) && (segment.Reference != null))
                     {
                     if (segment.Reference.ObjectGuid == room.ObjectGuid)
@@ -260,7 +260,7 @@ namespace Brivelin.CyAEC
 
             // Each room text is attached to the first room on the same foil whose contour contains
             // the text's origin. A text that lies in no room keeps its current parent.
-            foreach (Brivelin.CyAEC.Model.BRoomText roomText in AECManager.aa)
+            foreach (Brivelin.CyAEC.Model.BRoomText roomText in AECManager.UnparentedObjects)
               {
               foreach (Brivelin.CyAEC.Model.BRoom room in allRooms)
                 {
@@ -275,7 +275,8 @@ namespace Brivelin.CyAEC
                   }
                 }
               }
-            AECManager.L(environment, (BStory)null);
+            AECManager.UnparentedObjects.Clear();
+            environment.ChangedStory = null;
 
             if (environment.Terrain.TerrainObject != null)
               {
@@ -288,11 +289,11 @@ namespace Brivelin.CyAEC
               }
             // The change handler is attached only after cleanup, so the removals made above do not
             // reach it.
-            e.Document.DocumentBaseObjectModified += new Brivelin.CyCore.Document.DocumentBaseObjectEventHandler(AR.OnDocumentBaseObjectChanged);
+            e.Document.DocumentBaseObjectModified += new Brivelin.CyCore.Document.DocumentBaseObjectEventHandler(OnDocumentBaseObjectChanged);
             }
           finally
             {
-            AECManager.L(environment, previousState);
+            environment.RebuildMode = previousState;
             }
 
           // Terrain validation runs after the previous state has been restored.
@@ -479,7 +480,7 @@ namespace Brivelin.CyAEC
           {
           // A normal removal only suspends wall and room clipping. The returned flag is kept in v
           // so that the after-handler re-enables clipping only if this call actually disabled it.
-          if (e.Type == RemoveObjectsEventArgs.RemoveType.Normal)
+          if (e.Type == RemoveObjectsEventArgs.RemoveType.Default)
             {
             AECManager.v = AECManager.DisableWallsAndRoomClipping();
             return;
@@ -496,7 +497,7 @@ namespace Brivelin.CyAEC
           {
           try
             {
-            if (e.Type == RemoveObjectsEventArgs.RemoveType.Normal)
+            if (e.Type == RemoveObjectsEventArgs.RemoveType.Default)
               {
               if (AECManager.v)
                 {
@@ -594,7 +595,7 @@ namespace Brivelin.CyAEC
         /// </summary>
         private static void OnBeforeInsertObjects(object sender, Brivelin.CyCore.InsertObjectsEventArgs e)
           {
-          if (e.EventType == Brivelin.CyCore.InsertObjectsEventArgs.InsertType.Normal)
+          if (e.EventType == Brivelin.CyCore.InsertObjectsEventArgs.InsertType.Insert)
             {
             AECManager.v = AECManager.DisableWallsAndRoomClipping();
             return;
@@ -611,7 +612,7 @@ namespace Brivelin.CyAEC
           {
           try
             {
-            if (e.EventType == Brivelin.CyCore.InsertObjectsEventArgs.InsertType.Normal)
+            if (e.EventType == Brivelin.CyCore.InsertObjectsEventArgs.InsertType.Insert)
               {
               if (AECManager.v)
                 {

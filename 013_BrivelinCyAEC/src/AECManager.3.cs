@@ -292,7 +292,7 @@ namespace Brivelin.CyAEC
                     }
                 }
                 // Ceilings come from the current building, but roofs come from the whole document.
-                BaseObjectCollList ceilingList = AECManager.GetCeilingObjects(env, ObjectSearchScope.CurrentBuilding, null, true);
+                BaseObjectCollList ceilingList = env.GetObjects(ObjectSearchScope.CurrentBuilding, null, typeof(BaseCeiling), true);
 
                 BaseObjectCollList roofList = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true);
                 // ActDoc is true, so each wall is rebuilt before it is clipped and earlier cuts do
@@ -461,7 +461,7 @@ namespace Brivelin.CyAEC
                                         else
                                         {
                                             //clip only walls reaching into the roof
-                                            Solid roofSolid = GetRoofSolidOfGivenType(env, roof, eRoofSolidTyp.AboveConstructionLayer, true, false, false);
+                                            Solid roofSolid = GetRoofSolid(env, roof, eRoofSolidTyp.AboveConstructionLayer, true, false, false);
                                             // The roof solid is cloned before the intersection so
                                             // the cached roof solid is not changed.
                                             if (!wall.HullSolid.Intersectioned((Solid)roofSolid.Clone()).IsEmpty)
@@ -529,16 +529,16 @@ namespace Brivelin.CyAEC
                     BaseRoof BaseRoofItem = (BaseRoof)enumerator.Current;
 
                     //Intersect each wall with the complete roofing solid
-                    roofClipWholeSolids.Add(AECManager.GetRoofSolidOfGivenType(Env, BaseRoofItem, eRoofSolidTyp.AboveConstructionLayer, true, false, false));
+                    roofClipWholeSolids.Add(AECManager.GetRoofSolid(Env, BaseRoofItem, eRoofSolidTyp.AboveConstructionLayer, true, false, false));
 
                     //Intersect walls with the cladding layer relative to raffers
-                    roofClipTopSideSolids.Add(AECManager.GetRoofSolidOfGivenType(Env, BaseRoofItem, eRoofSolidTyp.AboveRaftersCladding, true, false, false));
+                    roofClipTopSideSolids.Add(AECManager.GetRoofSolid(Env, BaseRoofItem, eRoofSolidTyp.AboveRaftersCladding, true, false, false));
 
                     //List of solids of internal cladding layer clip objects
-                    innerCladdingClipSolids.Add(AECManager.GetRoofSolidOfGivenType(Env, BaseRoofItem, eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, false, true, false));
+                    innerCladdingClipSolids.Add(AECManager.GetRoofSolid(Env, BaseRoofItem, eRoofSolidTyp.BelowTopSideOfIntenalCladdingLayer, false, true, false));
 
                     //List of solids of roof construction clip objects
-                    ceilingClipSolids.Add(AECManager.GetRoofSolidOfGivenType(Env, BaseRoofItem, eRoofSolidTyp.AboveConstructionLayer, false, false, false));
+                    ceilingClipSolids.Add(AECManager.GetRoofSolid(Env, BaseRoofItem, eRoofSolidTyp.AboveConstructionLayer, false, false, false));
                 }
             }
 
@@ -569,7 +569,7 @@ namespace Brivelin.CyAEC
                         IIBaseObjectEnumerator enumerator = List_of_BaseCeilingObjects.GetEnumerator();
                         while (enumerator.MoveNext())
                         {
-                            BaseCeiling baseCeiling = (BaseCeiling)enumerator.Current;
+                            AECElement baseCeiling = (AECElement)enumerator.Current;
                             // Dormer walls are never clipped against ceilings.
                             if (Wall_item.IsDormerWall) continue;//do not clip dormer walls against ceilings, since they are internal elements
                             Wall_item.ClipAgainstCeiling(baseCeiling.Solids);
@@ -586,7 +586,7 @@ namespace Brivelin.CyAEC
                             // inner cladding clip is skipped for it.
                             if (dormer.DormerProperties.SecFront.WallInfo.WallGuid == Wall_item.ObjectGuid)
                             {
-                                if ( dormer.DormerProperties.SecFront.WallInfo.SupportingPointType == SupportingPointType.Column
+                                if ( dormer.DormerProperties.SecFront.WallInfo.SupportingPointType == eSupportingPoint.Column
                                    )
                                 {
                                     topCapExists = false;
@@ -690,12 +690,12 @@ namespace Brivelin.CyAEC
         private static void AddWallToLayout(BEnvironment env, BaseWall wall, bool withIntersection, bool withCreateRooms, bool updateCeiling, BStory story)
         {
             //collect the wall for a later calculation
-            if (!q)
+            if (!clippingWallAndCreateRooms)
             {
                 // While q is false the wall is only queued once in u and processed later. Nothing
                 // is intersected.
-                if (!u.Contains(wall))
-                    u.Add(wall);
+                if (!deletedObjects.Contains(wall))
+                    deletedObjects.Add(wall);
                 return;
             }
 
@@ -757,14 +757,14 @@ namespace Brivelin.CyAEC
 
             // When q is set, the whole story plan is recalculated right away with null as
             // wallsToIntersect. Otherwise the wall is queued once in u.
-            if (q)
+            if (clippingWallAndCreateRooms)
             {
                 MeCalculateGroundPlan(story, true, null);
                 return;
             }
 
-            if (!u.Contains(wall))
-                u.Add(wall);
+            if (!deletedObjects.Contains(wall))
+                deletedObjects.Add(wall);
         }
 
         #endregion	

@@ -42,7 +42,7 @@ namespace Brivelin.CyAEC {
           UpdateRooms(pWall);
         }
 
-        if (o == true)
+        if (clipping == true)
         {
           BaseObjectCollList walls          = new BaseObjectCollList();
           walls.Add(pWall);
@@ -52,10 +52,10 @@ namespace Brivelin.CyAEC {
           
           // The wall is clipped against the story's bearers and all roofs first; then the bearers
           // that clip against this wall are clipped.
-          AECManager.BearersClipExecution(pEnv, walls, bearers, roofs, true);
+          AECManager.ClipCeilingDelegate(pEnv, walls, bearers, roofs, true);
 
-          BaseObjectCollList bearersToClip  = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
-          AECManager.BearersClipExecution(pEnv, bearersToClip, null, null, null, null, false, true);
+          BaseObjectCollList bearersToClip  = AECManager.strikeThroughObjects(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
+          AECManager.strikeThroughObjects(pEnv, bearersToClip, null, null, null, null, false, true);
         }
       }
       else
@@ -158,7 +158,7 @@ namespace Brivelin.CyAEC {
                   // saved ID is still consumed.
                   if (materialList.Count > (int)innerMatIDList[innerMatIndex])
                   {
-                    wallSeg.SetInnerMat(materialList[(int)innerMatIDList[innerMatIndex]]);
+                    wallSeg.SetInnerMat((AECMaterial)materialList[(int)innerMatIDList[innerMatIndex]]);
                     if ((int)innerMatIDList[innerMatIndex] < texTransList.Count)
 	                  {
                       // The copy always goes into the last entry of the wall's current texture
@@ -236,7 +236,7 @@ namespace Brivelin.CyAEC {
 
         pWall.Move(translationVector, false);
         
-        foreach (IBaseOpening opening in pWall.Openings)
+        foreach (BaseOpening opening in pWall.Openings)
         {
           opening.Move(translationVector, false);
         }
@@ -246,11 +246,11 @@ namespace Brivelin.CyAEC {
 
       // When q is false the wall is only queued in u, once, and the rest of the post-processing is
       // deferred.
-      if (q == false)
+      if (clippingWallAndCreateRooms == false)
       {
-        if (u.Contains(pWall) == false)
+        if (deletedObjects.Contains(pWall) == false)
         {
-          u.Add(pWall);
+          deletedObjects.Add(pWall);
         }
 
         return;
@@ -263,7 +263,7 @@ namespace Brivelin.CyAEC {
           UpdateRooms(pWall);
         }
 
-        if (o == true)
+        if (clipping == true)
         {
           BaseObjectCollList walls          = new BaseObjectCollList();
           walls.Add(pWall);
@@ -271,10 +271,10 @@ namespace Brivelin.CyAEC {
           BaseObjectCollList bearers        = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, true);
           BaseObjectCollList roofs          = pEnv.GetObjects(ObjectSearchScope.Document, null, typeof(CyAEC.Elements.BaseRoof), true);
 
-          AECManager.BearersClipExecution(pEnv, walls, bearers, roofs, true);
+          AECManager.ClipCeilingDelegate(pEnv, walls, bearers, roofs, true);
 
-          BaseObjectCollList bearersToClip  = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
-          AECManager.BearersClipExecution(pEnv, bearersToClip, null, null, null, null, false, true);
+          BaseObjectCollList bearersToClip  = AECManager.strikeThroughObjects(pEnv, ObjectSearchScope.GivenObject, pWall.ParentStory, AECManager.ClipObjectType.Wall, walls);
+          AECManager.strikeThroughObjects(pEnv, bearersToClip, null, null, null, null, false, true);
         }
       }
       else
@@ -361,7 +361,7 @@ namespace Brivelin.CyAEC {
                 {
                   if (materialList.Count > (int)innerMatIDList[innerMatIndex])
                   {
-                    wallSeg.SetInnerMat(materialList[(int)innerMatIDList[innerMatIndex]]);
+                    wallSeg.SetInnerMat((AECMaterial)materialList[(int)innerMatIDList[innerMatIndex]]);
                     if ((int)innerMatIDList[innerMatIndex] < texTransList.Count)
 	                  {
                       pWall.Props.TextureTransformList[pWall.Props.TextureTransformList.Count - 1].CopyValuesFrom(texTransList[(int)innerMatIDList[innerMatIndex]]);
@@ -422,19 +422,19 @@ namespace Brivelin.CyAEC {
     /// </summary>
     private static void RelationUpdate(CyAEC.Model.BEnvironment pEnv, BStory pStory, BaseObjectCollList pWalls)
     {
-      if (o == true)
+      if (clipping == true)
       {
         BaseObjectCollList storeyBearers    = AECManager.GetBearers(pEnv, ObjectSearchScope.GivenObject, pStory, true);
         BaseObjectCollList roofs            = pEnv.GetObjects(ObjectSearchScope.Document, null, typeof(CyAEC.Elements.BaseRoof), true);
-        AECManager.BearersClipExecution(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Ceiling, storeyBearers, pWalls);
-        AECManager.BearersClipExecution(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Roof, roofs, pWalls);
+        AECManager.CollectWallsToClip(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Ceiling, pEnv.GetObjects(ObjectSearchScope.GivenObject, pStory, typeof(BaseCeiling)), pWalls);
+        AECManager.CollectWallsToClip(pEnv, ObjectSearchScope.GivenObject, pStory, AECManager.ClipObjectType.Roof, roofs, pWalls);
 
-        AECManager.BearersClipExecution(pEnv, pWalls, storeyBearers, roofs, true);
+        AECManager.ClipCeilingDelegate(pEnv, pWalls, storeyBearers, roofs, true);
 
         if (Settings.Diverse.AutoWallClipping == true)
 	      {
           BaseObjectCollList  storeyFloors    = pEnv.GetObjects(ObjectSearchScope.GivenObject, pStory, typeof(CyAEC.Elements.BaseFloor));
-          AECManager.BearersClipExecution(pEnv, storeyFloors, null, null, null, roofs, false, true);
+          AECManager.strikeThroughObjects(pEnv, storeyFloors, null, null, null, roofs, false, true);
 	      }
       }
 
@@ -467,6 +467,14 @@ namespace Brivelin.CyAEC {
     /// <summary>
     /// Returns only bearers whose wall type equals pWallType; an empty list if none match.
     /// </summary>
+    /// <summary>
+    /// All bearers in the scope (pRecursive as for GetObjects).
+    /// </summary>
+    private static BaseObjectCollList GetBearers(CyAEC.Model.BEnvironment pEnv, ObjectSearchScope pSearchScope, BaseObject pParent, bool pRecursive)
+    {
+      return pEnv.GetObjects(pSearchScope, pParent, typeof(CyAEC.Elements.BaseBearer), pRecursive);
+    }
+
     private static BaseObjectCollList GetBearers(CyAEC.Model.BEnvironment pEnv, ObjectSearchScope pSearchScope, BaseObject pParent, WallType pWallType)
     {
       BaseObjectCollList          bearers             = new BaseObjectCollList();
@@ -535,7 +543,7 @@ namespace Brivelin.CyAEC {
     private static void ClipBearers(CyAEC.Model.BEnvironment pEnv, CyAEC.Elements.BaseBearer pBearer)
     {
       if (pBearer == null) return;
-      if (o == false) return;
+      if (clipping == false) return;
 
       BStory                          story               = AECManager.GetStoryFromFoil(pBearer.Document, pBearer.Foil);
       BaseObjectCollList              collection          = new BaseObjectCollList();
@@ -549,7 +557,7 @@ namespace Brivelin.CyAEC {
       if (pBearer.Props.WallType == WallType.UpstandBeam)
       {
         BaseObjectCollList            bearerToClip        = pEnv.GetObjects(ObjectSearchScope.GivenObject, story, typeof(CyAEC.Elements.BaseFloor));
-        AECManager.BearersClipExecution(pEnv, bearerToClip, componentToSetSolid, null, null, null, false, true);
+        AECManager.strikeThroughObjects(pEnv, bearerToClip, componentToSetSolid, null, null, null, false, true);
       }
 
       BaseObjectCollList              roofs               = pEnv.GetObjects(ObjectSearchScope.Document, null, typeof(CyAEC.Elements.BaseRoof), true);
@@ -569,7 +577,7 @@ namespace Brivelin.CyAEC {
     private static void ClipBearers(CyAEC.Model.BEnvironment pEnv, BaseBearer pBearer, BFoil pFoil)
     {
       if (pBearer == null) return;
-      if (o == false) return;
+      if (clipping == false) return;
       if (pFoil == null) return;
 
 
@@ -587,14 +595,14 @@ namespace Brivelin.CyAEC {
       BaseObjectCollList floorsList   = pEnv.GetObjects(ObjectSearchScope.GivenObject, story, typeof(CyAEC.Elements.BaseFloor));
 
       // do the process
-      AECManager.BearersClipExecution(pEnv, floorsList, bearers, chimneys, supportsList, roofsInDoc, true, true);
+      AECManager.strikeThroughObjects(pEnv, floorsList, bearers, chimneys, supportsList, roofsInDoc, true, true);
     }
 
 
     private static void MoveBearer(CyAEC.Model.BEnvironment pEnv, CyAEC.Elements.BaseBearer pBearer)
     {
       if (pBearer == null) return;
-      if (o == false) return;
+      if (clipping == false) return;
 
       pEnv.Document.ViewManRemove(pBearer, false);
 

@@ -50,7 +50,7 @@ namespace Brivelin.CyAEC
                             // always the route into the result.
                             if (floorZi >= (r.GetLevelZ() + r.RoofCladdingBottom.Min.z))
                             {
-                                addObject(intersectedObj, f);
+                                AddUniqueItemsToList(intersectedObj, f);
                             }
                         }
                     }
@@ -68,7 +68,7 @@ namespace Brivelin.CyAEC
                                 // wall's intersected top-view edges lies inside the floor contour.
                                 if (f.Contour.IsAnyPointInside(w.TopViewEdgesIntersected))
                                 {
-                                    addObject(intersectedObj, f);
+                                    AddUniqueItemsToList(intersectedObj, f);
                                 }
                             }
                         }
@@ -86,7 +86,7 @@ namespace Brivelin.CyAEC
                             {
                                 if (f.Contour.IsAnyPointInside(rasten.TopViewEdgesIntersected))
                                 {
-                                    addObject(intersectedObj, f);
+                                    AddUniqueItemsToList(intersectedObj, f);
                                 }
                             }
                         }
@@ -110,7 +110,7 @@ namespace Brivelin.CyAEC
                             scht2d.Transform(scht.Transformation.Matrix);
                             if ((f.Contour.IsAnyPointInside(scht2d)))
                             {
-                                addObject(intersectedObj, f);
+                                AddUniqueItemsToList(intersectedObj, f);
                             }
                         }
                     }
@@ -130,7 +130,7 @@ namespace Brivelin.CyAEC
                             supp2dBB.Transform(support.Transformation.Matrix);
                             if ((f.Contour.IsAnyPointInside(supp2dBB)))
                             {
-                                addObject(intersectedObj, f);
+                                AddUniqueItemsToList(intersectedObj, f);
                             }
                         }
                     }
@@ -203,7 +203,7 @@ namespace Brivelin.CyAEC
                     SolidCollList roofSolids = new SolidCollList();
                     foreach (BaseRoof r in intersectingRoof)
                     {
-                        int i = roofSolids.Add(AECManager.GetSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
+                        int i = roofSolids.Add(AECManager.GetRoofSolid(env, r, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
                     }
                     analyzeSolids.AddRange(roofSolids);
                 }
@@ -239,7 +239,7 @@ namespace Brivelin.CyAEC
             if (obj == null)
                 return;
             // Each entry point does nothing unless the switch tested here is on.
-            if (!o)
+            if (!clipping)
                 return;
             // The storey is taken from the floor's foil. Supports and upstand bearers are searched
             // in that storey only, while chimneys are gathered from the whole document.
@@ -248,7 +248,7 @@ namespace Brivelin.CyAEC
             int ind1 = toClipObject.Add(obj);
             BaseObjectCollList intersectingSupport = env.GetObjects(ObjectSearchScope.GivenObject, st, typeof(BaseSupport));
             BaseObjectCollList intersectingChimneys = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseChimney));
-            BaseObjectCollList intersectingUpstandBearers = strikeThroughObjects(env, ObjectSearchScope.GivenObject, st, WallType.UpstandBeam);
+            BaseObjectCollList intersectingUpstandBearers = GetBearers(env, ObjectSearchScope.GivenObject, st, WallType.UpstandBeam);
 
             // Roofs are passed as null, so this floor is clipped only against bearers, chimneys,
             // supports and its room's walls. The contour is re-fitted to openings with walls
@@ -262,14 +262,14 @@ namespace Brivelin.CyAEC
         {
             if (obj == null)
                 return;
-            if (!o)
+            if (!clipping)
                 return;
             BStory st = GetStoryFromFoil(obj.Document, obj.Foil);
             BaseObjectCollList toClipObject = new BaseObjectCollList();
             toClipObject.Add(obj);
-            BaseObjectCollList intersectingSupport = strikeThroughObjects(env, ObjectSearchScope.GivenObject, st, true);
+            BaseObjectCollList intersectingSupport = GetBearers(env, ObjectSearchScope.GivenObject, st, true);
             BaseObjectCollList intersectingRoofs = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true);
-            BaseObjectCollList intersectingUpstandBearers = strikeThroughObjects(env, ObjectSearchScope.GivenObject, st, WallType.UpstandBeam);
+            BaseObjectCollList intersectingUpstandBearers = GetBearers(env, ObjectSearchScope.GivenObject, st, WallType.UpstandBeam);
             BaseObjectCollList intersectingChimneys = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseChimney));
             BaseObjectCollList intersectingSupports = env.GetObjects(ObjectSearchScope.GivenObject, st, typeof(BaseSupport));
             BaseObjectCollList intersectingRoofWindows = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoofWindow));
@@ -282,15 +282,15 @@ namespace Brivelin.CyAEC
             // In the second pass the floor's room is the object being worked on rather than the
             // floor itself.
             int i = inMagicRoom.Add(obj.Room);
-            strikeThroughObjects(env, inMagicRoom, intersectingSupport, intersectingRoofs, intersectingSupports, intersectingChimneys, true);
-            BaseObjectCollList carryOn = strikeThroughObjects(env, inMagicRoom);
-            strikeThroughObjects(env, carryOn, intersectingSupport, intersectingRoofWindows, intersectingChimneys, intersectingSupports, intersectingRoofs, true);
+            ClipRooms(env, inMagicRoom, intersectingSupport, intersectingRoofs, intersectingSupports, intersectingChimneys, true);
+            BaseObjectCollList carryOn = GetRoofClippedCladdings(env, inMagicRoom);
+            ClipInternalCladdings(env, carryOn, intersectingSupport, intersectingRoofWindows, intersectingChimneys, intersectingSupports, intersectingRoofs, true);
         }
         private static void strikeThroughStair(BEnvironment env, BaseStair obj)
         {
             if (obj == null)
                 return;
-            if (!o)
+            if (!clipping)
                 return;
             BStory st = GetStoryFromFoil(obj.Document, obj.Foil);
             // A stair with an aperture only triggers a ceiling update of its storey. No clipping
@@ -302,7 +302,7 @@ namespace Brivelin.CyAEC
         {
             if (obj == null)
                 return;
-            if (!o)
+            if (!clipping)
                 return;
             if (foil == null)
                 return;
@@ -319,21 +319,21 @@ namespace Brivelin.CyAEC
             // The floors of the storey that the support's plan rectangle overlaps.
             BaseObjectCollList interSecSupports = strikeThroughObjects(env, ObjectSearchScope.GivenObject, st, ClipObjectType.Support, toClipObject);
             BaseObjectCollList objects = new BaseObjectCollList();
-            collectIntersectingObjects(env, ObjectSearchScope.GivenObject, st, ClipObjectType.Support, toClipObject, objects);
-            BaseObjectCollList intersectingUpstandBearers = strikeThroughObjects(env, ObjectSearchScope.GivenObject, st, WallType.UpstandBeam);
+            ClipRooms(env, ObjectSearchScope.GivenObject, st, ClipObjectType.Support, toClipObject, objects);
+            BaseObjectCollList intersectingUpstandBearers = GetBearers(env, ObjectSearchScope.GivenObject, st, WallType.UpstandBeam);
             BaseObjectCollList intersectingChimneys = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseChimney));
             BaseObjectCollList tmpObjs3 = new BaseObjectCollList();
-            strikeThroughObjects(env, ObjectSearchScope.Document, null, ClipObjectType.Support, obj, tmpObjs3);
-            BaseObjectCollList carryOn2 = strikeThroughObjects(env, ObjectSearchScope.GivenObject, st, true);
+            ClipRoofs(env, ObjectSearchScope.Document, null, ClipObjectType.Support, obj, tmpObjs3);
+            BaseObjectCollList carryOn2 = GetBearers(env, ObjectSearchScope.GivenObject, st, true);
             BaseObjectCollList intersectingRoofWindows = env.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoofWindow));
 
             //raus
             strikeThroughObjects(env, interSecSupports, intersectingUpstandBearers, intersectingChimneys, sameStorySupports, tmpObjs3, true, true);
 
             //rein
-            strikeThroughObjects(env, objects, carryOn2, tmpObjs3, sameStorySupports, intersectingChimneys, true);
-            BaseObjectCollList carryOn3 = strikeThroughObjects(env, objects);
-            strikeThroughObjects(env, carryOn3, carryOn2, intersectingRoofWindows, intersectingChimneys, sameStorySupports, tmpObjs3, true);
+            ClipRooms(env, objects, carryOn2, tmpObjs3, sameStorySupports, intersectingChimneys, true);
+            BaseObjectCollList carryOn3 = GetRoofClippedCladdings(env, objects);
+            ClipInternalCladdings(env, carryOn3, carryOn2, intersectingRoofWindows, intersectingChimneys, sameStorySupports, tmpObjs3, true);
         }
 
 
@@ -375,12 +375,12 @@ namespace Brivelin.CyAEC
                             // roof cladding.
                             if ((storey.Level + s.Height) >= (r.GetLevelZ() + r.RoofCladdingBottom.Min.z))
                             {
-                                Solid sRoof = AECManager.GetSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
+                                Solid sRoof = AECManager.GetRoofSolid(env, r, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false);
                                 // A clone of the roof solid is intersected, so the solid returned
                                 // by GetSolid is not altered by the test.
                                 if (!(s.HullSolid.Intersectioned((Solid)sRoof.Clone())).IsEmpty)
                                 {
-                                    addObject(sachen, s);
+                                    AddUniqueItemsToList(sachen, s);
                                 }
                             }
                         }
@@ -403,7 +403,7 @@ namespace Brivelin.CyAEC
                                 supp2dBB.Transform(s.Transformation.Matrix);
                                 if ((c.Contour.IsAnyPointInside(supp2dBB)))
                                 {
-                                    addObject(sachen, s);
+                                    AddUniqueItemsToList(sachen, s);
                                 }
                             }
                         }
@@ -429,7 +429,7 @@ namespace Brivelin.CyAEC
             {
                 foreach (BaseRoof r in intersectingRoof)
                 {
-                    int i = toClipRoof.Add(AECManager.GetSolid(env, r, Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
+                    int i = toClipRoof.Add(AECManager.GetRoofSolid(env, r, Elements.Roof.eRoofSolidTyp.AboveConstructionLayer, true, false, false));
                 }
             }
             if (intersectingCeilings != null)
@@ -458,26 +458,26 @@ namespace Brivelin.CyAEC
         {
             if (obj == null)
                 return;
-            if (!o)
+            if (!clipping)
                 return;
             BStory st = GetStoryFromFoil(obj.Document, obj.Foil);
             BaseObjectCollList toClipSup = new BaseObjectCollList();
             int ind3 = toClipSup.Add(obj);
             BaseObjectCollList interSecSupports = new BaseObjectCollList();
-            strikeThroughObjects(env, ObjectSearchScope.Document, null, ClipObjectType.Support, obj, interSecSupports);
-            BaseObjectCollList interSecCeilings = strikeThroughObjects(env, ObjectSearchScope.GivenObject, st, true);
+            ClipRoofs(env, ObjectSearchScope.Document, null, ClipObjectType.Support, obj, interSecSupports);
+            BaseObjectCollList interSecCeilings = GetBearers(env, ObjectSearchScope.GivenObject, st, true);
             BaseObjectCollList interSecFloors = env.GetObjects(ObjectSearchScope.GivenObject, st, typeof(BaseFloor));
             BaseObjectCollList toStrike = new BaseObjectCollList();
-            collectIntersectingObjects(env, ObjectSearchScope.GivenObject, st, ClipObjectType.Support, toClipSup, toStrike);
+            ClipRooms(env, ObjectSearchScope.GivenObject, st, ClipObjectType.Support, toClipSup, toStrike);
 
             //raus
             strikeThroughSupport(env, toClipSup, interSecSupports, interSecCeilings, false);
             strikeThroughObjects(env, interSecFloors, null, null, toClipSup, null, false, true);
 
             //rein
-            strikeThroughObjects(env, toStrike, null, null, toClipSup, null, true);
-            BaseObjectCollList toStrike2 = strikeThroughObjects(env, toStrike);
-            strikeThroughObjects(env, toStrike2, null, null, null, toClipSup, null, false);
+            ClipRooms(env, toStrike, null, null, toClipSup, null, true);
+            BaseObjectCollList toStrike2 = GetRoofClippedCladdings(env, toStrike);
+            ClipInternalCladdings(env, toStrike2, null, null, null, toClipSup, null, false);
         }
 
         /// <summary>
@@ -487,7 +487,7 @@ namespace Brivelin.CyAEC
         {
             if (obj == null)
                 return;
-            if (!o)
+            if (!clipping)
                 return;
             // This overload returns early when the foil is null or has no storey. The following
             // call still runs in that case.

@@ -25,7 +25,7 @@ namespace Brivelin.CyAEC
             {
                 return;
             }
-            if (!o)
+            if (!clipping)
             {
                 return;
             }
@@ -40,7 +40,7 @@ namespace Brivelin.CyAEC
 
             // Roofs, chimneys and roof windows are taken from the whole document, while supports
             // and overlapping objects are limited to the cladding's story.
-            BaseObjectCollList objColl = ObjectsOverlappingStory(pGE, Model.ObjectSearchScope.GivenObject, pStory, true);
+            BaseObjectCollList objColl = ClipCeilings(pGE, Model.ObjectSearchScope.GivenObject, pStory, true);
             BaseObjectCollList roofList = pGE.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true);
             BaseObjectCollList supports = pGE.GetObjects(ObjectSearchScope.GivenObject, pStory, typeof(BaseSupport));
             BaseObjectCollList chimneys = pGE.GetObjects(ObjectSearchScope.Document, null, typeof(BaseChimney));
@@ -48,8 +48,8 @@ namespace Brivelin.CyAEC
 
             // Ceilings are adjusted for the story geometry first, then for the cladding change
             // using the same lists.
-            AdjustCeilingsForStoryGeometryChange(pGE, roomList, objColl, roofList, supports, chimneys, true);
-            AdjustCeilingsForCladdingOrMastChange(pGE, collList, objColl, roofWindows, chimneys, supports, roofList, true);
+            ClipRooms(pGE, roomList, objColl, roofList, supports, chimneys, true);
+            ClipInternalCladdings(pGE, collList, objColl, roofWindows, chimneys, supports, roofList, true);
         }
 
         /// <summary>
@@ -186,7 +186,7 @@ namespace Brivelin.CyAEC
                     {
                         if (d.DormerProperties.SecFront.WallInfo.WallGuid == wall.ObjectGuid)
                         {
-                            if (d.DormerProperties.SecFront.WallInfo.SupportingPointType == Settings.EnumDormerHorizWallBottomProp.Chimney)
+                            if (d.DormerProperties.SecFront.WallInfo.SupportingPointType == Elements.Roof.eSupportingPoint.Column)
                             {
                                 bFirstCheck = false;
                             }
@@ -279,7 +279,7 @@ namespace Brivelin.CyAEC
                     {
                         if (d.DormerProperties.SecFront.WallInfo.WallGuid == wall.ObjectGuid)
                         {
-                            if (d.DormerProperties.SecFront.WallInfo.SupportingPointType == Settings.EnumDormerHorizWallBottomProp.Chimney)
+                            if (d.DormerProperties.SecFront.WallInfo.SupportingPointType == Elements.Roof.eSupportingPoint.Column)
                             {
                                 bFirstCheck = false;
                             }
@@ -424,7 +424,7 @@ namespace Brivelin.CyAEC
 
                 // YL runs before any subtraction, so every Difference below works on the solid as
                 // it stands after this call.
-                iRoom.YL();
+                iRoom.CreateDependentObjects();
 
                 BStory pStory = GetStoryFromFoil(iRoom.Document, iRoom.Foil);
 
@@ -592,7 +592,7 @@ namespace Brivelin.CyAEC
             }
 
             // Every item must be a BaseInternalCladding, since the cast throws otherwise.
-            foreach (BaseCladding cladding in pInnerCladdingColl)
+            foreach (BaseInternalCladding cladding in pInnerCladdingColl)
             {
                 BaseInternalCladding innerCladding = (BaseInternalCladding)cladding;
 
@@ -633,7 +633,7 @@ namespace Brivelin.CyAEC
             // holds depend on the cladding's story.
             SolidCollList collSolidTotal = new SolidCollList();
 
-            foreach (BaseCladding innerCladding in pInnerCladdings)
+            foreach (BaseInternalCladding innerCladding in pInnerCladdings)
             {
 
                 BaseInternalCladding t = (BaseInternalCladding)innerCladding;
@@ -658,7 +658,7 @@ namespace Brivelin.CyAEC
                 // without a null check.
                 if (pCeilingList != null)
                 {
-                    foreach (BaseCladding c in pCeilingList)
+                    foreach (BaseCeiling c in pCeilingList)
                     {
                         BaseCeiling ceiling = (BaseCeiling)c;
                         BStory s = GetStoryFromFoil(ceiling.Document, ceiling.Foil);

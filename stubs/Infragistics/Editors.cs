@@ -13,13 +13,12 @@ namespace Infragistics.Win
     public enum DropDownStyle { Default, DropDown, DropDownList }
 
     /// <summary>One item of an option set or value list: a value with its display text.</summary>
-    public class ValueListItem
+    public class ValueListItem : Infragistics.Shared.SubObjectBase
     {
         public ValueListItem() { }
         public ValueListItem(object dataValue, string displayText) { DataValue = dataValue; DisplayText = displayText; }
         public object DataValue { get; set; }
         public string DisplayText { get; set; }
-        public string ForceApplyResources { get; set; }
         public object Tag { get; set; }
         /// <summary>The look of the item; its Image (an image list index or an Image) is drawn before the text.</summary>
         public Appearance Appearance { get; set; }
@@ -51,6 +50,7 @@ namespace Infragistics.Win.UltraWinEditors
     public class UltraTextEditor : TextBox, System.ComponentModel.ISupportInitialize
     {
         public UltraTextEditor() { ButtonsRight = new EditorButtonsCollection(this); }
+        public ScrollBars Scrollbars { get { return ScrollBars; } set { ScrollBars = value; } }
         public void BeginInit() { }
         public void EndInit() { }
         public event EventHandler ValueChanged;
@@ -244,11 +244,12 @@ namespace Infragistics.Win.UltraWinEditors
     public class UltraComboEditor : ComboBox, System.ComponentModel.ISupportInitialize
     {
         public UltraComboEditor() { Items = new ComboEditorItems(this); DrawMode = DrawMode.OwnerDrawFixed; }
+        /// <summary>The look of the editor; a plain combo box has one look.</summary>
+        public EmbeddableElementDisplayStyle DisplayStyle { get; set; }
         public void BeginInit() { }
         public void EndInit() { }
         public new ComboEditorItems Items { get; }
         public ImageList ImageList { get; set; }
-        public EmbeddableElementDisplayStyle DisplayStyle { get; set; }
         public Color ImageTransparentColor { get; set; }
         public new DropDownStyle DropDownStyle
         {

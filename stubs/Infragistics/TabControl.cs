@@ -99,6 +99,7 @@ namespace Infragistics.Win.UltraWinTabControl
         private readonly UltraTabsCollection tabs;
         private bool syncing;
         public UltraTabControl() { tabs = new UltraTabsCollection(this); }
+        public Appearance ActiveTabAppearance { get; set; } = new Appearance();
         public UltraTabsCollection Tabs { get { return tabs; } }
         public UltraTabSharedControlsPage SharedControlsPage { get; set; }
         public UltraTabSharedControlsPage SharedControls { get { return SharedControlsPage; } }
@@ -107,6 +108,8 @@ namespace Infragistics.Win.UltraWinTabControl
         public UltraWinTabs.TabLayoutStyle TabLayoutStyle { get; set; }
         public Appearance Appearance { get; set; } = new Appearance();
         public Appearance ClientAreaAppearance { get; set; } = new Appearance();
+        /// <summary>Kept as given; the stand-in's tabs show no close button.</summary>
+        public Appearance CloseButtonAppearance { get; set; } = new Appearance();
         public bool UseAppStyling { get; set; }
         public Margins TabPageMargins { get; } = new Margins();
         public DefaultableBoolean ShowButtonSeparators { get; set; }

@@ -10,6 +10,20 @@ using System.Windows.Forms;
 namespace Infragistics.Win.UltraWinTree
 {
     public enum NodeStyle { Default, Standard, CheckBox, CheckBoxTriState, OptionButton, Synchronized }
+    public enum NodeDoubleClickAction { Default, None, ToggleExpansion, ToggleCheckbox }
+    public enum ExpandAllType { Always, OnlyNodesWithChildren }
+    public enum NodeConnectorStyle { Default, None, Dotted, Solid, Dashed, Inset }
+
+    /// <summary>Walks the nodes of a collection as UltraTreeNode.</summary>
+    public class NodeEnumerator : IEnumerator
+    {
+        private readonly IEnumerator inner;
+        internal NodeEnumerator(IEnumerator inner) { this.inner = inner; }
+        public UltraTreeNode Current { get { return (UltraTreeNode)inner.Current; } }
+        object IEnumerator.Current { get { return inner.Current; } }
+        public bool MoveNext() { return inner.MoveNext(); }
+        public void Reset() { inner.Reset(); }
+    }
 
     /// <summary>Appearances of a node or of all nodes of a tree.</summary>
     public class Override
@@ -23,7 +37,10 @@ namespace Infragistics.Win.UltraWinTree
         public NodeStyle NodeStyle { get { return style; } set { style = value; Changed?.Invoke(); } }
         /// <summary>Whether the node's text may be edited (Default: as the tree says).</summary>
         public DefaultableBoolean LabelEdit { get; set; }
+        /// <summary>What a double click on a node does (the tree view toggles expansion itself).</summary>
+        public NodeDoubleClickAction NodeDoubleClickAction { get; set; }
         internal object NodeImage { get { return node.Image; } }
+        internal Appearance NodeAppearanceOrNull { get { return node; } }
         internal object SelectedImage { get { return selected.Image; } }
     }
 
@@ -68,6 +85,13 @@ namespace Infragistics.Win.UltraWinTree
         }
         public bool Expanded { get { return IsExpanded; } set { if (value) Expand(); else Collapse(); } }
         public void CollapseAll() { Collapse(false); }
+        /// <summary>Expands the node and its descendants (OnlyNodesWithChildren: those that have child nodes).</summary>
+        public void ExpandAll(ExpandAllType type)
+        {
+            if (type == ExpandAllType.Always || HasNodes) Expand();
+            foreach (UltraTreeNode child in Nodes) child.ExpandAll(type);
+        }
+        public void BringIntoView() { EnsureVisible(); }
         public bool Enabled { get; set; } = true;
         public CheckState CheckedState { get { return Checked ? CheckState.Checked : CheckState.Unchecked; } set { Checked = value == CheckState.Checked; } }
         public Override Override
@@ -79,6 +103,44 @@ namespace Infragistics.Win.UltraWinTree
             }
         }
         internal Override OverrideOrNull { get { return nodeOverride; } }
+        /// <summary>Images shown left of the text; the first one is the node's image where its own appearance has none.</summary>
+        public NodeImagesCollection LeftImages { get { return leftImages ?? (leftImages = new NodeImagesCollection(() => Control?.RequestImages())); } }
+        internal NodeImagesCollection LeftImagesOrNull { get { return leftImages; } }
+        private NodeImagesCollection leftImages;
+        private TreeNodeCollection hiddenFrom;
+        private int hiddenIndex;
+        /// <summary>A hidden node leaves its collection and comes back at its place when shown again.</summary>
+        public bool Visible
+        {
+            get { return hiddenFrom == null; }
+            set
+            {
+                if (value == Visible) return;
+                if (!value)
+                {
+                    TreeNodeCollection owner = base.Parent != null ? base.Parent.Nodes : TreeView?.Nodes;
+                    if (owner == null) return;
+                    hiddenIndex = Index;
+                    Remove();
+                    hiddenFrom = owner;
+                }
+                else
+                {
+                    hiddenFrom.Insert(Math.Min(hiddenIndex, hiddenFrom.Count), this);
+                    hiddenFrom = null;
+                }
+            }
+        }
+    }
+
+    /// <summary>The left images of a tree node.</summary>
+    public class NodeImagesCollection
+    {
+        private readonly List<object> images = new List<object>();
+        private readonly Action changed;
+        internal NodeImagesCollection(Action changed) { this.changed = changed; }
+        public int Add(object image) { images.Add(image); changed?.Invoke(); return images.Count - 1; }
+        internal object First { get { return images.Count > 0 ? images[0] : null; } }
     }
 
     /// <summary>The child nodes of a tree or a node, as UltraTreeNode.</summary>
@@ -95,12 +157,15 @@ namespace Infragistics.Win.UltraWinTree
         public int Add(UltraTreeNode node) { inner.Add(node); return inner.Count - 1; }
         public void AddRange(UltraTreeNode[] nodes) { inner.AddRange(nodes); }
         public void Insert(int index, UltraTreeNode node) { inner.Insert(index, node); }
+        public UltraTreeNode Insert(int index, string key, string text) { var n = new UltraTreeNode(key, text); inner.Insert(index, n); return n; }
+        public int IndexOf(string key) { for (int i = 0; i < inner.Count; i++) if (((UltraTreeNode)inner[i]).Key == key) return i; return -1; }
         public void Remove(UltraTreeNode node) { inner.Remove(node); }
         public void RemoveAt(int index) { inner.RemoveAt(index); }
         public void Clear() { inner.Clear(); }
         public bool Contains(UltraTreeNode node) { return inner.Contains(node); }
         public int IndexOf(UltraTreeNode node) { return inner.IndexOf(node); }
-        public IEnumerator GetEnumerator() { return inner.GetEnumerator(); }
+        public NodeEnumerator GetEnumerator() { return new NodeEnumerator(inner.GetEnumerator()); }
+        IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
 
     /// <summary>The selected nodes (one at most here).</summary>
@@ -141,7 +206,7 @@ namespace Infragistics.Win.UltraWinTree
         /// <summary>The tree's elements for hit tests: a node's expansion indicator or its client area.</summary>
         public Infragistics.Win.UIElement UIElement { get { return new TreeUIElement(this); } }
         private TreeNodesCollection nodes;
-        private readonly Override treeOverride = new Override();
+        private Override treeOverride = new Override();
         private readonly SelectedNodesCollection selected = new SelectedNodesCollection();
         private readonly ImageList images = new ImageList();
         private readonly Dictionary<Image, string> imageKeys = new Dictionary<Image, string>();
@@ -151,6 +216,11 @@ namespace Infragistics.Win.UltraWinTree
 
         public UltraTree() { treeOverride.Changed = RequestImages; CheckBoxes = false; columnSettings.FullRowChanged = v => FullRowSelect = v; LabelEdit = true; }
         public ColumnSettings ColumnSettings { get { return columnSettings; } }
+        public Appearance Appearance { get; set; } = new Appearance();
+        /// <summary>None hides the lines between the nodes.</summary>
+        public NodeConnectorStyle NodeConnectorStyle { get { return ShowLines ? NodeConnectorStyle.Default : NodeConnectorStyle.None; } set { ShowLines = value != NodeConnectorStyle.None; } }
+        /// <summary>Raised when a node becomes the active node.</summary>
+        public event AfterNodeChangedEventHandler AfterActivate;
 
         /// <summary>A label is editable only where the node's (or else the tree's) Override allows it.</summary>
         protected override void OnBeforeLabelEdit(NodeLabelEditEventArgs e)
@@ -165,12 +235,23 @@ namespace Infragistics.Win.UltraWinTree
         public void BeginInit() { }
         public void EndInit() { RequestImages(); }
         public new TreeNodesCollection Nodes { get { return nodes ?? (nodes = new TreeNodesCollection(base.Nodes)); } }
-        public Override Override { get { return treeOverride; } }
+        /// <summary>Ends an update; the tree is redrawn at once when asked.</summary>
+        public void EndUpdate(bool immediateRefresh) { EndUpdate(); if (immediateRefresh) Refresh(); }
+        public Override Override { get { return treeOverride; } set { treeOverride = value ?? new Override(); treeOverride.Changed = RequestImages; RequestImages(); } }
         public UltraTreeNode ActiveNode { get { return SelectedNode as UltraTreeNode; } set { SelectedNode = value; } }
         public SelectedNodesCollection SelectedNodes { get { selected.Set(SelectedNode as UltraTreeNode); return selected; } }
         public new event AfterNodeChangedEventHandler AfterCheck;
         public new event AfterNodeChangedEventHandler AfterExpand;
         public new event AfterNodeChangedEventHandler AfterCollapse;
+        public new event AfterNodeChangedEventHandler AfterLabelEdit;
+        /// <summary>A finished edit gives the node its new text, then AfterLabelEdit is raised for the node.</summary>
+        protected override void OnAfterLabelEdit(NodeLabelEditEventArgs e)
+        {
+            base.OnAfterLabelEdit(e);
+            if (e.CancelEdit || e.Label == null) return;
+            e.Node.Text = e.Label;
+            AfterLabelEdit?.Invoke(this, new NodeEventArgs(e.Node as UltraTreeNode));
+        }
         public new event AfterNodeSelectEventHandler AfterSelect;
         public new event BeforeNodeSelectEventHandler BeforeSelect;
 
@@ -199,6 +280,7 @@ namespace Infragistics.Win.UltraWinTree
         {
             base.OnAfterSelect(e);
             AfterSelect?.Invoke(this, new SelectEventArgs(new SelectedNodesCollection(e.Node as UltraTreeNode)));
+            AfterActivate?.Invoke(this, new NodeEventArgs(e.Node as UltraTreeNode));
             RequestImages();
         }
         protected override void OnAfterCheck(TreeViewEventArgs e) { base.OnAfterCheck(e); OnAfterCheck(new NodeEventArgs(e.Node as UltraTreeNode)); }
@@ -232,12 +314,22 @@ namespace Infragistics.Win.UltraWinTree
                 var u = t as UltraTreeNode;
                 var o = u?.OverrideOrNull;
                 if (o != null && o.NodeStyle == NodeStyle.CheckBox) anyCheck = true;
-                var img = (o?.NodeImage ?? treeOverride.NodeImage) as Image;
+                var img = (o?.NodeImage ?? u?.LeftImagesOrNull?.First ?? treeOverride.NodeImage) as Image;
                 var sel = (o?.SelectedImage ?? treeOverride.SelectedImage) as Image ?? img;
                 t.ImageKey = KeyOf(img);
                 t.SelectedImageKey = KeyOf(sel);
+                if (o != null) ApplyText(t, o.NodeAppearanceOrNull);
                 Walk(t.Nodes, ref anyCheck);
             }
+        }
+
+        /// <summary>A node's own appearance: its fore colour and bold font.</summary>
+        private void ApplyText(TreeNode t, Appearance a)
+        {
+            if (a == null) return;
+            if (!a.ForeColor.IsEmpty && t.ForeColor != a.ForeColor) t.ForeColor = a.ForeColor;
+            FontStyle style = a.FontData.Bold == DefaultableBoolean.True ? FontStyle.Bold : FontStyle.Regular;
+            if ((t.NodeFont ?? Font).Style != style) t.NodeFont = new Font(Font, style);
         }
 
         private string KeyOf(Image img)

@@ -11,10 +11,13 @@ namespace Infragistics.Win
     public enum UIElementBorderStyle { Default, None, Solid, Inset, InsetSoft, Raised, RaisedSoft, Rounded1, Rounded4, RoundedSolid, Dotted, Dashed, TwoColor, Rounded4Thick }
     public enum ScaleImage { Never, OnlyWhenNeeded, Always }
     public enum ToolTipDisplayStyle { Default, Standard, BalloonTip, Office2007 }
-    public enum EmbeddableElementDisplayStyle { Default, Standard, Office2007 }
     public enum ToolTipImage { Default, None, Info, Warning, Error, Custom }
     public enum HAlign { Default, Left, Center, Right }
+    public enum EmbeddableElementDisplayStyle { Default, Standard, Office2000, OfficeXP, Office2003, VisualStudio2005, Office2007, WindowsVista, ScenicRibbon, Office2010, Office2013 }
+    /// <summary>An item a drop-down button shows (the popup control container).</summary>
+    public interface IPopupItem { }
     public enum VAlign { Default, Top, Middle, Bottom }
+    public enum Alpha { Default, UseAlphaLevel, Opaque, Transparent }
 
     /// <summary>Look of an element: colours and image. The image may be an Image, or a key/index into an image list.</summary>
     public partial class Appearance
@@ -26,12 +29,16 @@ namespace Infragistics.Win
         public string ForceApplyResources { get; set; }
         public Color BackColor { get; set; } = Color.Empty;
         public Color BackColor2 { get; set; } = Color.Empty;
+        /// <summary>Kept as given; the stand-in draws BackColor as is.</summary>
+        public Alpha BackColorAlpha { get; set; }
         public Color BackColorDisabled { get; set; } = Color.Empty;
         public Color BackColorDisabled2 { get; set; } = Color.Empty;
         public Color ForeColor { get; set; } = Color.Empty;
         public Color BorderColor { get; set; } = Color.Empty;
+        public Color BorderColor2 { get; set; } = Color.Empty;
         public object Image { get; set; }
         public HAlign TextHAlign { get; set; }
+        public string TextHAlignAsString { get { return TextHAlign.ToString(); } set { TextHAlign = (HAlign)Enum.Parse(typeof(HAlign), value); } }
         public VAlign TextVAlign { get; set; }
         public HAlign ImageHAlign { get; set; }
         public VAlign ImageVAlign { get; set; }

@@ -1,16 +1,9 @@
 using System;
 using System.Collections.Generic;
 using System.Drawing;
-using Brivelin.AEC.AEC;
-using Brivelin.AEC.AEC.Behaviors;
-using Brivelin.AEC.AEC.UI;
-using Brivelin.AEC.Area;
-using Brivelin.AEC.Area.Areas;
-using Brivelin.AEC.Text;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.V2D.ViewTools;
 using Brivelin.CyGUI.Drawing;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
@@ -160,7 +153,7 @@ namespace A
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             return false;
         }
@@ -193,7 +186,7 @@ namespace A
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
                 return Color.Black;
             }
         }
@@ -236,20 +229,20 @@ namespace A
                 {
                     MarkerProperties aMarkerProp = new MarkerProperties();
                     aMarkerProp.MarkerColor = GetColor(aLine);
-                    V2DObject aV2DPoint = new V2DPoint(new Vector2(aDPoint1.X, aDPoint1.Y), aMarkerProp);
+                    V2DObject aV2DPoint = new V2DPoint(new Vector2(aDPoint1.X, aDPoint1.Y), aMarkerProp, V2DObject.defaultBehaviorFlags);
                     int nIndex = this.DV2DObjList.Add(aV2DPoint);
                 }
                 else
                 {
                     LineProperties aLineProp = new LineProperties();
                     aLineProp.LineColor = GetColor(aLine);
-                    V2DObject aV2DLine = new V2DLine(aLine2, aLineProp);
+                    V2DObject aV2DLine = new V2DLine(aLine2, aLineProp, V2DObject.defaultBehaviorFlags);
                     int nIndex = this.DV2DObjList.Add(aV2DLine);
                 }
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -280,12 +273,12 @@ namespace A
                 if (aP2.IsValid == false) return;
                 aP2.Closed = true;
 
-                V2DObject aV2DPoly = new V2DPolygon(aP2, FillProperties.Empty, aLineProp);
+                V2DObject aV2DPoly = new V2DPolygon(aP2, FillProperties.Empty, aLineProp, V2DObject.defaultBehaviorFlags);
                 nIndex = this.DV2DObjList.Add(aV2DPoly);
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -333,14 +326,14 @@ namespace A
                 {
                     if (aP2.PointCount > 1)
                     {
-                        V2DObject aV2DPolygon = new V2DPolygon(aP2, FillProperties.Empty, aLineProp);
+                        V2DObject aV2DPolygon = new V2DPolygon(aP2, FillProperties.Empty, aLineProp, V2DObject.defaultBehaviorFlags);
                         int nIndex = this.DV2DObjList.Add(aV2DPolygon);
                     }
                 }
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -386,12 +379,12 @@ namespace A
 
                 if (aP2.IsValid == false) return;
 
-                V2DObject aV2DPoly = new V2DPolygon(aP2, FillProperties.Empty, aLineProp);
+                V2DObject aV2DPoly = new V2DPolygon(aP2, FillProperties.Empty, aLineProp, V2DObject.defaultBehaviorFlags);
                 int nIndex2 = this.DV2DObjList.Add(aV2DPoly);
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -425,14 +418,14 @@ namespace A
 
                         int nIndex = aP3.Points.Add(new Vector3(aPt2.X, aPt2.Y, aPt2.Z));
                     }
-                    V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp);
+                    V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp, V2DObject.defaultBehaviorFlags);
                     int nIndex2 = this.DV2DObjList.Add(aV2DArc);
                 }
                 #endregion
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -463,14 +456,14 @@ namespace A
 
                         aP3.Points.Add(new Vector3(aPt2.X, aPt2.Y, aPt2.Z));   
                     }
-                    V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp);
+                    V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp, V2DObject.defaultBehaviorFlags);
                     this.DV2DObjList.Add(aV2DArc);
                 }
                 #endregion
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -500,14 +493,14 @@ namespace A
 
                         int nIndex = aP3.Points.Add(new Vector3(aPt2.X, aPt2.Y, aPt2.Z));   
                     }
-                    V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp);
+                    V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp, V2DObject.defaultBehaviorFlags);
                     int nIndex2 = this.DV2DObjList.Add(aV2DArc);
                 }
                 #endregion
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -540,12 +533,12 @@ namespace A
 
                 if (aP3 == null) return;
 
-                V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp);
+                V2DObject aV2DArc = new V2DArc(new Poly2(aP3), FillProperties.Empty, aLineProp, V2DObject.defaultBehaviorFlags);
                 int nIndex2 = this.DV2DObjList.Add(aV2DArc);
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -597,13 +590,13 @@ namespace A
                 vAdjustVec *= (fFontHeight - 1) * dHei * 0.5;
 
                 V2DText aText2 = new V2DText(new Vector2(m_ViewMan.WCtoViewManC(new Vector3(aPt.X, aPt.Y, aPt.Z))) - vAdjustVec,
-                    aText.Text, aFont, dHei, dWid, true, dAng, aColor, 1, HAlignment.LEFT, VAlignment.BOTTOM, V2DObjectBehaviorFlags.Selectable, 10);
+                    aText.Text, aFont, dHei, dWid, true, dAng, aColor, 1, HAlignment.Left, VAlignment.Bottom, V2DObjectBehaviorFlags.Selectable, 10);
                 aText2.Visible = true;
                 int nIndex = this.DV2DObjList.Add(aText2);
             }
             catch (System.Exception e1)
             {
-                Logging.Log(this, e1.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e1.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -683,13 +676,13 @@ namespace A
                 Font aFont = new Font(aText.FontName, 1f, aText.TextStyle);
                 float fFontHeight = aFont.GetHeight();
 
-                V2DText aText2 = new V2DText(vTextLoc, aText.Text, aFont, dHeight, dWdith, true, dAng, aColor, 1, HAlignment.LEFT, VAlignment.MIDDLE, V2DObjectBehaviorFlags.Selectable, 10);
+                V2DText aText2 = new V2DText(vTextLoc, aText.Text, aFont, dHeight, dWdith, true, dAng, aColor, 1, HAlignment.Left, VAlignment.Center, V2DObjectBehaviorFlags.Selectable, 10);
                 aText2.Visible = true;
                 this.DV2DObjList.Add(aText2);
             }
             catch (System.Exception e1)
             {
-                Logging.Log(this, e1.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e1.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -717,12 +710,12 @@ namespace A
                     int nIndex = aL2.Add(new Line2(aPoint1.X, aPoint1.Y, aPoint2.X,
                                           aPoint2.Y));
                 }
-                V2DMultiLines aV2DMLines = new V2DMultiLines(aL2, aLineProp);
+                V2DMultiLines aV2DMLines = new V2DMultiLines(aL2, aLineProp, V2DObject.defaultBehaviorFlags);
                 this.DV2DObjList.Add(aV2DMLines);
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }
@@ -753,14 +746,14 @@ namespace A
 
                 aLineProp.FillProperties = new FillProperties();
                 aLineProp.FillProperties.Image = aImageEnt.Picture;
-                aLineProp.FillProperties.FillStyle = FillStyle.TEXTURE;
+                aLineProp.FillProperties.FillStyle = FillStyle.Texture;
 
-                V2DImage aImageObj = new V2DImage(new Poly2(aP3), aLineProp.FillProperties, LineProperties.Empty);
+                V2DImage aImageObj = new V2DImage(new Poly2(aP3), aLineProp.FillProperties, LineProperties.Empty, V2DObject.defaultBehaviorFlags);
                 int nIndex2 = this.DV2DObjList.Add(aImageObj);
             }
             catch (Exception e)
             {
-                Logging.Log(this, e.StackTrace, LoggingType.ERROR);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
             }
             #endregion
         }

@@ -20,7 +20,6 @@ using Brivelin.AECPlus;
 using Brivelin.AECPlus.Elements.Roof;
 using Brivelin.CyAEC.Elements.Roof;
 using Infragistics.Win;
-using Infragistics.Win.UltraWinInfoList;
 using System.Collections.Generic;
 using System.Reflection.Emit;
 using System.Security.AccessControl;
@@ -489,9 +488,9 @@ namespace Brivelin.AECPlus.BatiRoof
 			if (updateDialogData == false)
 			{
 				updatingDialogData = true;
-				result = UpdateDialogDataResult.Updated;
+				result = UpdateDialogDataResult.DialogUpdated;
 			}
-			else result = UpdateDialogDataResult.DataAndDialogUpdated;
+			else result = UpdateDialogDataResult.DialogUpdated;
 			updatingDialogData = false;
 			return result;
 		}

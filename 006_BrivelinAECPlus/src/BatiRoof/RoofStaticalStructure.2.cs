@@ -182,11 +182,11 @@ namespace Brivelin.AECPlus.BatiRoof
                                 {
                                     if (vector.z > 0.001)
                                     {
-                                        this.PlaceJointSaw(eRefPageTyp.AbsTop, current, 0, neighbour, ref flag);
+                                        this.PlaceJointSaw(eRefPageTyp.eTop, current, 0, neighbour, ref flag);
                                     }
                                     else
                                     {
-                                        this.PlaceJointSaw(eRefPageTyp.AbsBottom, current, 0, neighbour, ref flag);
+                                        this.PlaceJointSaw(eRefPageTyp.eBottom, current, 0, neighbour, ref flag);
                                     }
                                 }
                             }
@@ -208,11 +208,11 @@ namespace Brivelin.AECPlus.BatiRoof
                                 {
                                     if (vector.z > 0.001)
                                     {
-                                        this.PlaceJointSaw(eRefPageTyp.AbsBottom, current, 1, neighbour, ref flag);
+                                        this.PlaceJointSaw(eRefPageTyp.eBottom, current, 1, neighbour, ref flag);
                                     }
                                     else
                                     {
-                                        this.PlaceJointSaw(eRefPageTyp.AbsTop, current, 1, neighbour, ref flag);
+                                        this.PlaceJointSaw(eRefPageTyp.eTop, current, 1, neighbour, ref flag);
                                     }
                                 }
                             }
@@ -395,7 +395,7 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                 if (roofCrease.tempGlobalMatrix == null)
                 {
-                    roofCrease.VL();
+                    roofCrease.CalcCurrentMatrix();
                 }
                 Crease crease = roofCrease.CreaseProperties.Data;
                 Vector3 a = roofCrease.tempGlobalMatrix.MultNormalNotNormalize(new Vector3(0.0, 1.0, 0.0));

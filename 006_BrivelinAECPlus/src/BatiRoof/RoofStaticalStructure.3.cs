@@ -126,7 +126,7 @@ namespace Brivelin.AECPlus.BatiRoof
                         paraBarefacedVert.dBackCut = crease.RafterRidgeCutProjection;
                         paraBarefacedVert.dDrillDia = 0.0;
                         paraBarefacedVert.iLocation = paraBaseSaw.RL;
-                        paraBarefacedVert.refPage = eRefPageTyp.topPage;
+                        paraBarefacedVert.refPage = eRefPageTyp.eTop;
                         // Only a node whose lap joint was actually placed is removed. Every other
                         // node still receives the fallback cut against the neighbour plane below.
                         if (T_node.CNC_PlaceMachineOperation(paraBarefacedVert.New_CNC(), paraBarefacedVert.locPt) != null)
@@ -297,7 +297,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 L(edge, nodes, T_PlaneP1, null, RafterRidgeYCut, levelZ);
                                 break;
                             }
-                            if (crease.RafterRidgeType == eRafterRidgeType.Vertical)
+                            if (crease.RafterRidgeType == eRafterRidgeType.eVertial)
                             {
                                 PlaceRidgeLapJoints(crease, edge, nodes, levelZ);
                             }
@@ -331,7 +331,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 }
                                 else
                                 {
-                                    NcPage nc = new NcPage(T_NcNode, eRefPageTyp.frontPage, true);
+                                    NcPage nc = new NcPage(T_NcNode, eRefPageTyp.eFront, true);
                                     // The first node's local X axis is taken into the element's
                                     // front-page frame. Its y sign picks the element face nearer
                                     // to the rafters, ±half of sizeY. The sign rule is reversed
@@ -410,7 +410,7 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                 // The crease's global matrices are needed below. VL is called only when they have
                 // not been built yet.
-                baseRoofCrease.VL();
+                baseRoofCrease.CalcCurrentMatrix();
             }
             PlanePN T_plane = new PlanePN(new Vector3(), new Vector3(0.0, 0.0, 1.0));
             Vector3 v = new Vector3(1.0, 0.0, 0.0);
@@ -457,7 +457,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             if (baseRoofCrease.tempGlobalMatrix == null)
             {
-                baseRoofCrease.VL();
+                baseRoofCrease.CalcCurrentMatrix();
             }
             PlanePN T_plane = new PlanePN(new Vector3(), new Vector3(0.0, 0.0, 1.0));
             IIBaseObjectEnumerator enumerator = baseObjectCollList.GetEnumerator();
@@ -502,8 +502,8 @@ namespace Brivelin.AECPlus.BatiRoof
         {
             // Both crease setup calls run unconditionally, so the rays below are built in fresh
             // crease matrices.
-            baseRoofCrease.VL();
-            baseRoofCrease.EL();
+            baseRoofCrease.CalcCurrentMatrix();
+            baseRoofCrease.ComputeRoofSurfaceParameters();
             BaseObjectCollList baseObjectCollList4 = new BaseObjectCollList();
             RayXYZArray rayXYZArray2 = GetRafterRays(baseRoofCrease, baseObjectCollList);
             RayXYZArray rayXYZArray3 = GetRafterRays(baseRoofCrease, baseObjectCollList2);
@@ -568,7 +568,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     RayXYZArray rafterAxisList = baseRoofCrease.tempRafterAxisList;
                     if (rafterAxisList != null && rafterAxisList.Count >= 1)
                     {
-                        IEnumerator enumerator = baseRoofCrease.YL(true).Rays.GetEnumerator();
+                        IEnumerator enumerator = baseRoofCrease.DachflaechenKantenToC1_lokCoordAlt(true).Rays.GetEnumerator();
                         while (enumerator.MoveNext())
                         {
                             GarmeZoEdge garmeZoEdge = ((RayXYZ)enumerator.Current).Tag as GarmeZoEdge;

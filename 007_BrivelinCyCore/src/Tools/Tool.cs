@@ -62,7 +62,11 @@ namespace Brivelin.CyCore.Tools
          Point,
          Object,
          Abort,
-         Exit
+         Exit,
+			// names of another version
+			Continue = GoOn,
+			Success = Done,
+			Exception = Abort
       }
 
       [Flags]
@@ -74,7 +78,15 @@ namespace Brivelin.CyCore.Tools
          PermanentOptionsControl = 8,
          NoCursor = 16,
          RetainTransformationCS = 32,
-         Universal2D = 64
+         Universal2D = 64,
+         // Named by the 2D graphics plug-in's line selection tools (009).
+         UndoOnStop = 128,
+         Target = 256,
+         // Named by 006's beam tools (another version's flags): kept on the tool, read by none.
+         duplicate = 512,
+         flag_locked = 1024,
+         pointTransfer = 2048,
+         FilterActive = 4096
       }
 
       public Tool(Document doc, BFoil foil, string undoText, Cursor cursor, ExclusiveMode exclusiveMode)

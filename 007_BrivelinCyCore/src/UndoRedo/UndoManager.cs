@@ -41,7 +41,14 @@ namespace Brivelin.CyCore.UndoRedo
 			Rotated,
 			Mirrored,
 			Transformed,
-			Resized
+			Resized,
+			// names of other versions the 013 files use: same-meaning values, the rest added at the end.
+			Model,
+			RebuildUndo,
+			RedoGroup,
+			UndoGroup,
+			// name of another version the 013 files use
+			Active
 		}
 		#endregion //UndoType
 

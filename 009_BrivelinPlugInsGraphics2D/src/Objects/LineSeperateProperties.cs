@@ -7,13 +7,9 @@ using System.Xml.Serialization;
 using System.Runtime.Serialization;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore;
-using Brivelin.CyCore.Attributes;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Guides;
-using Brivelin.CyCore.Widgets;
 using Brivelin.CyGUI.Base;
-using Brivelin.CyGUI.Dialogs;
-using Brivelin.CyGUI.Validation;
 using Brivelin.CyMath;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.Lib3D;
@@ -258,7 +254,7 @@ namespace Brivelin.PlugIns.Graphics2D.Objects
 				}
 				catch(Exception ex)
 				{
-					Logging.Log(null, ex.StackTrace, LoggingType.WARNING);
+					Logging.Log(null, ex.StackTrace, LoggingType.Warning);
 				}
 			}
 			// ***************************************************
@@ -338,7 +334,7 @@ namespace Brivelin.PlugIns.Graphics2D.Objects
 				}
 				catch (Exception ex)
 				{
-					Logging.Log(null, ex.StackTrace, LoggingType.WARNING);
+					Logging.Log(null, ex.StackTrace, LoggingType.Warning);
 				}
 			}
 			// ***************************************************

@@ -4,17 +4,14 @@ using System.Text;
 using Brivelin.CyCore.Tools;
 using System.Windows.Forms;
 using Brivelin.CyMath;
-using Brivelin.PlugIns.Graphics2D.Properties;
 using Brivelin.PlugIns.Graphics2D.Objects;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.PlugIns.Graphics2D.Cursors;
 using Brivelin.PrilaZo;
-using Brivelin.CyCore.Structs;
 
 using Brivelin.CyCore.Graphics3D;
-using Brivelin.CyAEC.Objects;
 using Brivelin.AECPlus.Tools;
 using Brivelin.PlugIns;
 using Brivelin.CyCore.Cursors;
@@ -72,7 +69,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
                     if (MultiSelect)
                     {
                         ShiftSelectionActive = true;
-                        return Result.Kept;
+                        return Result.GoOn;
                     }
                 }
                 return base.OnKeyDown(sender, e, viewMap);
@@ -80,7 +77,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
             catch (System.Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Kept;
+                return Result.GoOn;
             }
         }
         #endregion
@@ -96,7 +93,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
             catch (System.Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Kept;
+                return Result.GoOn;
             }
         }
         #endregion
@@ -111,12 +108,12 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
                     menu = contextMenu;
                     FillMenu();
                 }
-                return Result.Kept;
+                return Result.GoOn;
             }
             catch (System.Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Kept;
+                return Result.GoOn;
             }
         }
         #endregion
@@ -126,7 +123,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
             try
             {
                 base.Menu_ExitClick(sender, e);
-                Document.ToolStack.Pop(Result.Ended);
+                Document.ToolStack.Pop(Result.Exit);
             }
             catch (System.Exception ex)
             {
@@ -208,12 +205,12 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
                 {
                     AddSelectedObject(ShiftSelectionActive, iBL);
                 }
-                return Result.Kept;
+                return Result.GoOn;
             }
             catch (System.Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Kept;
+                return Result.GoOn;
             }
         }
         

@@ -2,13 +2,10 @@ using System;
 using System.Text;
 using Brivelin.CyCore.Tools;
 using System.Windows.Forms;
-using Brivelin.Data;
 using Brivelin.CyMath;
-using Brivelin.PlugIns.Graphics2D.Properties;
 using Brivelin.PlugIns.Graphics2D.Objects;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
-using Brivelin.CyCore.Structs;
 using Brivelin.PlugIns.Graphics2D.Cursors;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Cursors;
@@ -16,7 +13,6 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.AECPlus.Tools;
 using Brivelin.PrilaZo;
 using Brivelin.CyNcStruct.Lib3D;
-using Brivelin.CyAEC.Objects;
 using Brivelin.PlugIns;
 using Cursor = Brivelin.CyCore.Cursors.Cursor;
 using Application = Brivelin.CyCore.Application;
@@ -166,7 +162,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
             catch (System.Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Kept;
+                return Result.GoOn;
             }
         }
         public override Result OnMouseMove(object sender, MouseEventArgs e, IViewMapGeo viewMap)
@@ -181,7 +177,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
             catch (Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Kept;
+                return Result.GoOn;
             }
         }
         protected override Result TransferPoint(Vector3 point)
@@ -212,7 +208,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
                         selectedObjects.Add(bLP1);
                         
                     }
-                    return Result.Kept;
+                    return Result.GoOn;
                 }
                 else
                 {
@@ -240,7 +236,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
                     // Without a line-select cursor the tool stays active instead of ending.
                     if (cursor == null)
                     {
-                        return Result.Kept;
+                        return Result.GoOn;
                     }
                     // The rubber-band line is removed before leaving, so it does not stay drawn on
                     // the shared cursor.
@@ -252,14 +248,14 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
             catch (Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Kept;
+                return Result.GoOn;
             }
         }
         public override void Menu_ExitClick(object sender, EventArgs e)
         {
             base.Menu_ExitClick(sender, e);
             // Exiting from the menu also removes this tool from the stack and reports it as ended.
-            Document.ToolStack.Pop(Result.Ended);
+            Document.ToolStack.Pop(Result.Exit);
         }
         public override void SetStatusbarText()
         {

@@ -20,6 +20,8 @@ namespace Brivelin.CyAEC.Elements
     ExChanged = 4,
     ///<summary>Transformed</summary>
     Transformed = 5,
+    ///<summary>The parent changed (name of another version)</summary>
+    ChangedParent = 6
   }
 	/// <summary>
 	/// Outer is 0, so a WallType field that is never assigned reads as Outer rather than as an
@@ -35,7 +37,10 @@ namespace Brivelin.CyAEC.Elements
 		DivideRoom = 5,
 		Dormer = 6,
 		UnderBeam = 7,
-		UpstandBeam = 8
+		UpstandBeam = 8,
+		// the insertion wall types of other versions (IsInsertionWall reads them as a range).
+		MasterExternal = 9,
+		MasterInternal = 10
 	}
 	public enum bearerAreaType
 	{
@@ -60,7 +65,9 @@ namespace Brivelin.CyAEC.Elements
     ///<summary>Left</summary>
     Left,
     ///<summary>Right</summary>
-    Right
+    Right,
+    ///<summary>Center (the name of another version)</summary>
+    Middle = Center
   }
 
 	/// <summary>
@@ -74,7 +81,8 @@ namespace Brivelin.CyAEC.Elements
 		Left,
 		Front,
 		Top,
-		Bottom
+		Bottom,
+		Back = Left
 	}
 
 	public enum WallLocation

@@ -155,10 +155,10 @@ namespace Brivelin.CyAEC.Elements
 
 			// The embrasure is set and the dormer registered with the section only when the
 			// properties calculate successfully; otherwise the dormer stays unattached.
-			if (DormerProperties.Calculate())
+			if (DormerProperties.InitAECObject())
 			{
 				UpdateEmbrasure(ParentSection.ReferenceEdge);
-				double sectionParentLowLevel = DormerProperties.CalcOffsetGroundfloor( 0.5 );
+				double sectionParentLowLevel = DormerProperties.Shaping.RaiseAboveParent( 0.5 );
 
 				DormerProperties.ParentSection.AddDormer( this );
 			}
@@ -175,7 +175,7 @@ namespace Brivelin.CyAEC.Elements
 				// layout behind.
 				DormerProperties.Clear();
 
-				if (!DormerProperties.Calculate())
+				if (!DormerProperties.InitAECObject())
 					return false;
 
 				UpdateEmbrasure(ParentSection.ReferenceEdge);
@@ -184,7 +184,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			catch (Exception e)
 			{
-				Logging.Log(this, e.StackTrace, LoggingType.EXCEPTION_VERBOSE);
+				Logging.Log(this, e.StackTrace, LoggingType.ExceptionCaught);
 				return false;
 			}
 		}
@@ -392,7 +392,7 @@ namespace Brivelin.CyAEC.Elements
 						// Inform other objects that are depending on me:
 						// Clear the outdated data in the other objects so that
 						// it will be updated anew BEFORE the editing is finished.
-						FireBaseObjectModifiedEvent( BaseObjectEventDescription.RECALC );
+						FireBaseObjectModifiedEvent( BaseObjectEventDescription.RECALC, null );
 
 						// Removing and reinserting refreshes this dormer in the views with its new
 						// solids.
@@ -535,13 +535,34 @@ namespace Brivelin.CyAEC.Elements
 			UpdateEmbrasure(ParentSection.ReferenceEdge);
 		}
 
+		/// <summary>
+		/// After its roof is rebuilt the dormer lies on the foil of the roof it sits in.
+		/// </summary>
+		internal void ResetObjectFoil()
+		{
+			BaseRoof roof = ParentSection != null ? ParentSection.ParentObject as BaseRoof : null;
+			if (roof != null && roof.Foil != null)
+			{
+				objectFoil = roof.Foil;
+				objectFoilGuid = roof.FoilGuid;
+			}
+		}
+
+		/// <summary>
+		/// Before the dormer's sections go to the roof engine: its three sections are made if missing.
+		/// </summary>
+		internal void NL()
+		{
+			DormerProperties.CheckSections();
+		}
+
         /// <summary>
         /// Sets the embrasure of the dormer along the given line.
         /// </summary>
         /// <param name="line"></param>
 		private void UpdateEmbrasure(Line3 line)
 		{
-			DormerProperties.SetEmbrasure( line );
+			DormerProperties.SetReferenceEdges( line );
 		}
 
         /// <summary>
@@ -782,7 +803,7 @@ namespace Brivelin.CyAEC.Elements
 			newWall.WallSides[2].Segments[0].SetInnerMat( newWall.Props.Materials[2] as AECMaterial);
 			
 			if (insert)
-                this.Document.Insert(newWall, foil, Document.UndoMode.ADD_UNDOITEM);
+                this.Document.Insert(newWall, foil, Document.UndoMode.CreateItem);
 
 			return newWall;
 		}

@@ -63,7 +63,7 @@ namespace Brivelin.CyAEC.Elements
     /// Called when construct from catalog.
     /// </summary>
     internal BaseSupport(BaseSupportProperties L)
-      : base(null)
+      : base((Brivelin.CyCore.Document)null)
     {
       int pos = this.objectProps.Add(L);
       L.Materials.InstantiateVisuMaterials(true);
@@ -361,8 +361,8 @@ namespace Brivelin.CyAEC.Elements
     public bool CanDoModification(ResizeModifications modification)
     {
       if (FlagSet.AnyFlagsSet(modification,
-                              (ResizeModifications.StretchP2 |
-                               ResizeModifications.StretchP3)))
+                              (ResizeModifications.Resize |
+                               ResizeModifications.Resize)))
       {
         // only resizing at P1 allowed
         return false;
@@ -693,7 +693,7 @@ namespace Brivelin.CyAEC.Elements
               // Each edge of the discretized ellipse becomes one vertical quad of the given
               // Height. The top points are added in reverse so that the outline runs around the
               // face.
-              ILine3Enumerator allLinesEnum = discEllipseLp.GetEdges().GetEnumerator();
+              System.Collections.Generic.IEnumerator<Line3> allLinesEnum = discEllipseLp.GetEdges().GetEnumerator();
               while (allLinesEnum.MoveNext() == true)
               {
                 Line3 edge = allLinesEnum.Current;

@@ -50,7 +50,7 @@ namespace Brivelin.CyAEC.Elements{ using A = Brivelin.CyAEC;
                                     CM.Vector3 referenceNormal,
                                     IList propsList,
                                     Boolean previewObject):
-         base(doc, null, transformation, referenceNormal)
+         base(doc, (BaseOpeningElementContour)null, transformation, referenceNormal)
       {
          // Only property sets whose BaseObjectType is exactly this class and whose subtype is 0
          // are taken from the dialog list; everything else in propsList is ignored.
@@ -209,12 +209,12 @@ namespace Brivelin.CyAEC.Elements{ using A = Brivelin.CyAEC;
                case CG.Base.DialogChangeReason.Subtype_Changed:
                   // A subtype change rebuilds solids only when the compare level reaches
                   // HolesNeedRebuild; the construction file is never reloaded here.
-                  UpdateWindowConstruction(false, eventArgs.EventArgs.UpdateLevel >= C.CompareLevels.HolesNeedRebuild);
+                  UpdateWindowConstruction(false, eventArgs.EventArgs.UpdateLevel >= Brivelin.CyGUI.Base.CyDialogChangeEventArgs.UpdateLevelMedium);
                   break;
                case CG.Base.DialogChangeReason.File_Changed:
                   // A file change always rebuilds the solids and reloads the construction file
                   // only from NeedUpdate upwards.
-                  UpdateWindowConstruction(eventArgs.EventArgs.UpdateLevel >= C.CompareLevels.NeedUpdate, true);
+                  UpdateWindowConstruction(eventArgs.EventArgs.UpdateLevel >= Brivelin.CyGUI.Base.CyDialogChangeEventArgs.UpdateLevelLow, true);
                   break;
                case CG.Base.DialogChangeReason.Representation_Changed:
                   // Representation and property changes only refresh materials on the existing
@@ -544,7 +544,7 @@ namespace Brivelin.CyAEC.Elements{ using A = Brivelin.CyAEC;
          CAO.BaseOpeningProperties openingProps = OpeningProps;
 
          CAO.WindowRepresentationProperties winRepProps = WindowRepresentationProps;
-         if (winRepProps == null || winRepProps.DefaultRepresentationType == CAO.WindowRepresentationProperties.WindowRepresentationType.Empty)
+         if (winRepProps == null || winRepProps.DefaultRepresentationType == CAO.WindowRepresentationProperties.WindowRepresentationType.None)
             return result;
 
          CMG2D.Poly2 cutPoly = null;

@@ -17,6 +17,7 @@ using Brivelin.PrilaZo.Globalization;
 using Brivelin.CyCore;
 using Brivelin.CyAEC.Collections;
 using YL = A;
+using DictionaryEntry = System.Collections.DictionaryEntry;
 
 namespace Brivelin.CyAEC.Materials
 {
@@ -333,6 +334,18 @@ namespace Brivelin.CyAEC.Materials
 				visuMaterials[this.visuMaterialIndex] = this.visuMaterial;
 			}
 		} // UpdateVisuMaterials(SceneManager.MaterialList)
+
+		/// <summary>
+		/// Points the visual material at the entry of the given list at its index (the list of
+		/// an element copied with its materials).
+		/// </summary>
+		public void RestoreVisuMaterialReferences(MaterialList visuMaterials)
+		{
+			if (visuMaterials == null || visuMaterialIndex < 0 || visuMaterialIndex >= visuMaterials.Count || visuMaterials[visuMaterialIndex] == null)
+				return;
+			visuMaterial = visuMaterials[visuMaterialIndex];
+			visuMaterial.LockDispose = true;
+		}
 
 		public void ResetVisuMaterialIndex()
 		{

@@ -299,10 +299,10 @@ namespace Brivelin.CyAEC.Materials
 							// load material.
 							AECMaterialContainer.DataPack pack = new AECMaterialContainer.DataPack();
 							pack.material = CygFile.DecodeMaterialChunk(chunk,
-								ref pack.objectGuid,
-								ref pack.textureGuid,
-								ref pack.normalMapGuid,
-								ref pack.stringGuid,
+								out pack.objectGuid,
+								out pack.textureGuid,
+								out pack.normalMapGuid,
+								out pack.stringGuid,
 								true);
 							strBuffer.EntryGuidBuffer.Add(pack);
 						}
@@ -410,7 +410,7 @@ namespace Brivelin.CyAEC.Materials
 					// save textures.
 					for (int i = 0; i < textureList.Count; i++)
 					{
-						chunk = CygFile.CreateTextureChunk(textureList[i], FileEmbeddingType.EmbedData);
+						chunk = CygFile.CreateTextureChunk(textureList[i], FileEmbeddingType.Always);
 						if(chunk != null)
 							file.Chunks.Add(chunk);
 					}

@@ -524,7 +524,7 @@ namespace Brivelin.CyAEC.Materials
                         // the recent list points to.
                         AECMaterial material = (AECMaterial)materialStringEntry.Material.Clone();
                         material.LoadVisuMaterial();
-                        material.YL(visuMaterialIndex);
+                        material.SetVisuMaterialIndex(visuMaterialIndex);
                         this.m_MaterialList[this.m_MaterialIndex] = material;
                         this.m_EntryLabel.Text = material.Name;
                         this.m_UserMaterialPopupControlContainer.Close();
@@ -600,7 +600,7 @@ namespace Brivelin.CyAEC.Materials
                     AECMaterial current = (AECMaterial)enumerator1.Current;
                     // A name matches either without regard to case, or exactly (case-sensitive)
                     // with the user-material prefix added.
-                    string str = AECMaterialDatabase.UserMaterialPrefix + name;
+                    string str = AECMaterialDatabase.AddPrefix(name, true);
                     if (string.Compare(current.Name, name, true) == 0 || string.Compare(current.Name, str) == 0)
                         return current;
                 }
@@ -802,7 +802,7 @@ namespace Brivelin.CyAEC.Materials
                     // from its name.
                     material.Name = AECMaterialDatabase.StripPrefix(material.Name);
                     material.LoadVisuMaterial();
-                    material.YL(visuMaterialIndex);
+                    material.SetVisuMaterialIndex(visuMaterialIndex);
                     this.m_MaterialList[this.m_MaterialIndex] = material;
                     this.m_EntryLabel.Text = material.Name;
                     this.m_SelectedNode = this.m_TreeView.SelectedNode;
@@ -899,12 +899,12 @@ namespace Brivelin.CyAEC.Materials
             this.m_MaterialPopupControlContainer.Opening += new CancelEventHandler(this.m_MaterialPopupControlContainer_Opening);
             this.m_MaterialPopupControlContainer.Opened += new EventHandler(this.m_MaterialPopupControlContainer_Opened);
             componentResourceManager.ApplyResources((object)appearance1, "appearance1");
-            this.m_CategoryLabel.Appearance = (AppearanceBase)appearance1;
+            this.m_CategoryLabel.Appearance = appearance1;
             componentResourceManager.ApplyResources((object)this.m_CategoryLabel, "m_CategoryLabel");
             this.m_CategoryLabel.Name = "m_CategoryLabel";
             componentResourceManager.ApplyResources((object)this.m_EntryLabel, "m_EntryLabel");
             componentResourceManager.ApplyResources((object)appearance2, "appearance2");
-            this.m_EntryLabel.Appearance = (AppearanceBase)appearance2;
+            this.m_EntryLabel.Appearance = appearance2;
             this.m_EntryLabel.Name = "m_EntryLabel";
             componentResourceManager.ApplyResources((object)this.m_MaterialInfoButton, "m_MaterialInfoButton");
             this.m_MaterialInfoButton.Name = "m_MaterialInfoButton";

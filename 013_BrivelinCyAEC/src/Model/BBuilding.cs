@@ -325,7 +325,7 @@ namespace Brivelin.CyAEC.Model
                     foreach (Poly2 var in contours)
                     {
                         // Make sure the outline is on the CCW winding
-                        var.Winding = Util.WindingRule.CCW;
+                        var.Winding = Util.WindingRule.CounterClockwise;
 
                         // Make an outline poly
                         Poly3 poly3 = new Poly3(var, curStory.Level);
@@ -387,7 +387,7 @@ namespace Brivelin.CyAEC.Model
 
                 foreach (Poly2 var in contours)
                 {
-                    var.Winding = Util.WindingRule.CCW;
+                    var.Winding = Util.WindingRule.CounterClockwise;
 
                     // The lowest story starts 0.01 below its level and the top story is 0.01
                     // taller, so the stack of solids sticks out past the floor and roof planes.
@@ -588,6 +588,49 @@ namespace Brivelin.CyAEC.Model
 			apartments.Add(apartment);
 			this.currentApartment = apartment;
 		}
+
+        /// <summary>
+        /// Puts the new story above or below its source story (the stories beyond move by its
+        /// height), gives it a foil for each foil of the source to transfer (all, or the chosen
+        /// ones) holding copies of their transferable objects moved to the new story's level, and
+        /// makes it the current story.
+        /// </summary>
+        private bool AddStory(BStory newStory, StoryTransferProperties transferProps)
+        {
+            BStory source = transferProps.SourceStory;
+            bool above = transferProps.Above;
+            double levelOffset = above ? source.Height : -newStory.Height;
+            newStory.Props.Level = source.Level + levelOffset;
+            NewStoryRelocateAdjacent(source, newStory.Height, above);
+            AddStory(source, newStory, above);
+
+            foreach (BFoil foil in source.Foils.BaseObjectList)
+            {
+                if (foil == null || (!transferProps.FoilTransferAll && !transferProps.FoilTransferGuids.Contains(foil.ObjectGuid)))
+                    continue;
+                WorkingPlane plane = new WorkingPlane(foil.WorkingPlane.Name, foil.WorkingPlane);
+                plane.PlanePoint.z += levelOffset;
+                BFoilAEC newFoil = new BFoilAEC(Document, newStory, foil.WorkingPlane.Name, plane);
+                Document.Insert(newFoil, (BFoil)null, Document.UndoMode.None);
+                newStory.AddFoil(newFoil);
+                if (transferProps.ObjectTransfer == StoryTransferProperties.ObjectTransferType.None)
+                    continue;
+
+                BaseObjectCollList oneWayRefs = CollectOneWayReferences(foil, transferProps);
+                GuidCollList oldGuids = new GuidCollList();
+                GuidCollList newGuids = new GuidCollList();
+                foreach (BaseObject obj in foil.BaseObjectList)
+                {
+                    if (IsTransferable(obj, transferProps, oneWayRefs, true))
+                        CopyObjectToNewFoil(obj, transferProps, newFoil, oneWayRefs, oldGuids, newGuids);
+                }
+                foreach (BaseObject obj in newFoil.BaseObjectList)
+                    ApplyNewStoryOffset(newStory, source, obj, levelOffset);
+            }
+
+            currentStory = newStory;
+            return true;
+        }
 
         public void AddStory()
         {
@@ -971,7 +1014,7 @@ namespace Brivelin.CyAEC.Model
                     if (Application.ActiveViewMap != null)
                     {
                         Application.ActiveViewMap.ActiveFoil = currentStory.CurrentFoil;
-                        Document.UpdateAllViews(ViewUpdateReason.FoilVisibilityRollout, Application.ActiveViewMap);
+                        Document.UpdateAllViews(ViewUpdateReason.InvalidateView, Application.ActiveViewMap);
                     }
                 }
             }

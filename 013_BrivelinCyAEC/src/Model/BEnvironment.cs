@@ -538,6 +538,28 @@ namespace Brivelin.CyAEC.Model
 		}
 
 
+		// A terrain element or shaper inserted or removed: the terrain object is built again with
+		// (or without) it.
+		internal void SetTerrainObject(Brivelin.CyCore.BaseObject element)
+		{
+			if (terrain != null && terrain.TerrainObject != null)
+				terrain.TerrainObject.Rebuild(false);
+		}
+
+		internal void ClearTerrainObject(Brivelin.CyCore.BaseObject element)
+		{
+			SetTerrainObject(element);
+		}
+
+
+		// get/set RebuildMode: the AEC manager's updates keep it and set it back when they are done
+		public bool RebuildMode { get; set; }
+
+
+		// get/set ChangedStory: the storey the last change was made on (none after a full clipping update)
+		public BStory ChangedStory { get; set; }
+
+
 		// GetObjectData
 		// Serialization method
 		public override void GetObjectData(SerializationInfo info, StreamingContext context)

@@ -34,6 +34,7 @@ using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyAEC.Elements.Stair;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Materials;
+using WindingRule = Brivelin.CyMath.Util.WindingRule;
 
 namespace Brivelin.CyAEC.Model
 {
@@ -752,7 +753,7 @@ namespace Brivelin.CyAEC.Model
                 {
                     // The niches are cut out of the contour. Only the first resulting polygon is
                     // kept.
-                    var clipList = Poly2Clipper.Clip(Poly2Clipper.OperationType.clDifference, new Poly2Ex(newcontour), newPolyList);
+                    var clipList = Poly2Clipper.Clip(Poly2Clipper.OperationType.Difference, new Poly2Ex(newcontour), newPolyList);
                     if (clipList != null)
                     {
                         clipList.RemoveInvalidPolygons();
@@ -766,6 +767,13 @@ namespace Brivelin.CyAEC.Model
             newcontour.RemoveDuplicates();
             newcontour.Winding = WindingRule.CounterClockwise;
             return newcontour;
+        }
+
+        /// <summary>The room's floor fitted again to the openings of the walls around it.</summary>
+        internal void ConstructRoomFloor(WallSegmentList segList)
+        {
+            if (floor != null)
+                floor.AdjustContourToOpenings(true, segList);
         }
 
         /// <summary>
@@ -965,9 +973,12 @@ namespace Brivelin.CyAEC.Model
         /// <summary>
         /// Throws on null. Each segment is tagged with this room and replaces any earlier tag.
         /// </summary>
+        // stand-in: the message is in no file; it holds its own name.
+        private const string strRoomIsNoClosedShape = "strRoomIsNoClosedShape";
+
         internal void AfterSetSegments(WallSegmentList segments)
         {
-            if (segments == null) throw new BaseArgumentNullException(strRoomIsNoClosedShape);
+            if (segments == null) throw new BaseArgumentNullException(AECGuiPrj.strRoomIsNoClosedShape);
             foreach (var seg in segments)
             {
                 seg.Reference = this;
@@ -1120,12 +1131,12 @@ namespace Brivelin.CyAEC.Model
 
         public Brivelin.CyGUI.Drawing.HAlignment GetAutoHAlign(int childTextIndex)
         {
-            return HAlignment.Centered;
+            return HAlignment.Center;
         }
 
         public Brivelin.CyGUI.Drawing.VAlignment GetAutoVAlign(int childTextIndex)
         {
-            return VAlignment.Centered;
+            return VAlignment.Center;
         }
 
         #endregion
@@ -1824,7 +1835,7 @@ namespace Brivelin.CyAEC.Model
             {
                 // The cut keeps only the parts of the contour that overlap those footprints.
                 // Invalid results are dropped before the count check below.
-                nichePolyList = Poly2Clipper.Clip(Poly2Clipper.OperationType.clIntersection, new Poly2Ex(conturToProcess), polysOfAreaType);
+                nichePolyList = Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, new Poly2Ex(conturToProcess), polysOfAreaType);
                 nichePolyList.RemoveInvalidPolygons();
             }
             else
@@ -2036,13 +2047,13 @@ namespace Brivelin.CyAEC.Model
         {
             double height = 1.5;
 
-            var aecSettings = AECManager.AecTables.Categories[AECManager.AecTables.Settings];
+            var aecSettings = AECManager.AecTables.Categories[AecConstants.AecTables.Settings];
             if (aecSettings != null)
             {
-                var subSettings = aecSettings.Categories[AECManager.AecTables.NetLayoutArea];
+                var subSettings = aecSettings.Categories[AecConstants.AecTables.NetLayoutArea];
                 if (subSettings != null)
                 {
-                    var suspZoneForArea = subSettings.Options[AECManager.AecTables.SplitHeight];
+                    var suspZoneForArea = subSettings.Options[AecConstants.AecTables.SplitHeight];
                     if (suspZoneForArea != null)
                     {
                         if (suspZoneForArea.Value != null)
@@ -2289,7 +2300,7 @@ namespace Brivelin.CyAEC.Model
                         // Net-area split plane. For example, an elevation of 3.20 with the 1.5
                         // default puts the plane at 4.70.
                         Plane sp = new Plane(Vector3.unitZ, elevation + SplitHeightDIN277);
-                        var solidsSplit = polyVolume.Split(sp, lowerSolid, upperSolid, -1);
+                        polyVolume.Split(sp, lowerSolid, upperSolid, -1);
 
                         var upperHorzFaces = upperSolid.GetFacesPolysPlaneSpecific(sp);
                         for (int i = 0; i < upperHorzFaces.Count; i++)
@@ -2322,7 +2333,7 @@ namespace Brivelin.CyAEC.Model
                         // of 3.20 puts the planes at 4.20 and 5.20. Faces at the first plane count
                         // 0.5 and faces at the second count 1.
                         Plane sp1 = new Plane(Vector3.unitZ, elevation + 1);
-                        var solidsSplit1 = polyVolume.Split(sp1, lowerSolid100, upperSolid50, -1);
+                        polyVolume.Split(sp1, lowerSolid100, upperSolid50, -1);
 
                         // Die 50 % im oberen Abschnitt
                         var horzFaces50 = upperSolid50.GetFacesPolysPlaneSpecific(sp1);
@@ -2336,7 +2347,7 @@ namespace Brivelin.CyAEC.Model
                         var upperSolid100 = new Solid();
                         Plane sp2 = new Plane(Vector3.unitZ, elevation + 2);
                         // The second split runs on the part below the first plane.
-                        var solidsSplit2 = lowerSolid100.Split(sp2, lowerSolid, upperSolid100, -1);
+                        lowerSolid100.Split(sp2, lowerSolid, upperSolid100, -1);
 
                         // Die 100 % im oberen Hoehenabschnitt
                         var horzFaces100 = upperSolid100.GetFacesPolysPlaneSpecific(sp2);
@@ -2383,7 +2394,7 @@ namespace Brivelin.CyAEC.Model
             foreach (var poly in polys1)
             {
                 var poly2 = new Poly2Ex(poly);
-                var clippedAreas = Poly2Clipper.Clip(Poly2Clipper.OperationType.clIntersection, poly2, poly2DList);
+                var clippedAreas = Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, poly2, poly2DList);
                 if (clippedAreas != null)
                 {
                     if (clippedAreas.Count > 0)

@@ -2120,7 +2120,7 @@ namespace Brivelin.CyAEC.Model
 						// with existing rooms.
 						setting.RemoveDuplicates();
 						setting.RemoveUnnecessaryPoints();
-						setting.Winding = Util.WindingRule.ccw;
+						setting.Winding = Util.WindingRule.CounterClockwise;
 
 						HlpSetting cs = new HlpSetting (setting, workOutSegmentList);
 						contourList.Add (cs);
@@ -2624,30 +2624,30 @@ namespace Brivelin.CyAEC.Model
 					} 
 					else
 					{
-					   roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.roomTextModel);
+					   roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.RoomTextProperties);
 					}
 					deletedRoomTexts.RemoveAt(0);
 				}
 				else
 				{
-					roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.roomTextModel);
+					roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.RoomTextProperties);
 				}
 			}
 			else
 			{
-				roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.roomTextModel);
+				roomText = new BRoomText (Document, room, Application.ActiveView, BRoom.RoomTextProperties);
 			}
 
 			//Create a new Floor for every Room otherwise 
 			//this will conduce to errors when intersecting walls
-			room.ConstructRoomFloor (currentFoil, false, segmentList);
+			room.OnNewRoomSet (currentFoil, false, segmentList);
 			Document.Insert (room.Floor, currentFoil, Document.UndoMode.None);
 
 			AddRoom (room, CurrentFoil, Document.UndoMode.None);
 			UpdateWallSegmentsWithCurrentRoomRefs (room, segmentList);
 
 			AECManagerEventArgs args = new AECManagerEventArgs (room, null);
-			AECManager.OnAddedRoom (args);
+			AECManager.InvokeOneRoomCreated (args);
 
 			return room;
 		}
@@ -3381,12 +3381,12 @@ namespace Brivelin.CyAEC.Model
 					if (newRooms[i].Floor != null)
 					{
 						newRooms[i].Document.ViewManRemove (newRooms[i].Floor, false);
-						newRooms[i].Floor.ConvertTo (deletedRooms[idx].Floor);
+						newRooms[i].Floor.SetPropsAndDataFromObject (deletedRooms[idx].Floor);
                     
 						if (newRooms[i].Cladding != null)
 						{
 							newRooms[i].Document.ViewManRemove (newRooms[i].Cladding, false);
-							newRooms[i].Cladding.ConvertTo (deletedRooms[idx].Cladding);
+							newRooms[i].Cladding.CopyCladdingFrom (deletedRooms[idx].Cladding);
 							newRooms[i].Cladding.ConstructSolidGeometry();
 							newRooms[i].Document.ViewManInsert (newRooms[i].Cladding, false);
 						}
@@ -3410,12 +3410,12 @@ namespace Brivelin.CyAEC.Model
 					if (room != null)
 					{
 						// order new rooms
-						newRooms[i].ConvertTo(room);
+						newRooms[i].UseSourcePropertyData(room);
 						idxOfWhat = deletedRooms.IndexOf (room);
 					}
 					else
 					{
-						newRooms[i].ConvertTo(deletedRooms[0]);
+						newRooms[i].UseSourcePropertyData(deletedRooms[0]);
 					}
     
 					deletedRooms.RemoveAt(idxOfWhat);
@@ -3858,7 +3858,7 @@ namespace Brivelin.CyAEC.Model
 
 						if (grzInRe.Hit)
 						{
-							if (grzInRe.Type == Intersection2.LineIntersectionType.Segment)
+							if (grzInRe.Type == Intersection2.LineIntersectionType.InsideBoth)
 							{
 								return rightSegment;
 							}
@@ -3872,7 +3872,7 @@ namespace Brivelin.CyAEC.Model
 
 						if (grzInRe.Hit)
 						{
-							if (grzInRe.Type == Intersection2.LineIntersectionType.Segment)
+							if (grzInRe.Type == Intersection2.LineIntersectionType.InsideBoth)
 							{
 								return rightSegment;
 							}
@@ -3891,7 +3891,7 @@ namespace Brivelin.CyAEC.Model
 
 						if (grzInRe.Hit)
 						{
-							if (grzInRe.Type == Intersection2.LineIntersectionType.Segment)
+							if (grzInRe.Type == Intersection2.LineIntersectionType.InsideBoth)
 							{
 								return leftSegment;
 							}
@@ -3902,7 +3902,7 @@ namespace Brivelin.CyAEC.Model
 
 						if (grzInRe.Hit)
 						{
-							if (grzInRe.Type == Intersection2.LineIntersectionType.Segment)
+							if (grzInRe.Type == Intersection2.LineIntersectionType.InsideBoth)
 							{
 								return leftSegment;
 							}
@@ -3967,14 +3967,14 @@ namespace Brivelin.CyAEC.Model
 			// intersect the neighbouring parallel lines
 			Vector2 point = new Vector2();
 
-			if (nl[0].IntersectLine (nl[nl.Count-1], 1e-10, point) != Line2.IntersectLineResult.NoIntersection)
+			if (nl[0].IntersectLine (nl[nl.Count-1], 1e-10, point) != Line2.IntersectLineResult.None)
 			{
 				int nd = poly.Points.Add (new Vector2(point));
 			}
 
 			for (int ind = 0; ind < nl.Count - 1; ind++) 
 			{
-				if (nl[ind].IntersectLine (nl[ind+1], 1e-010, point) != Line2.IntersectLineResult.NoIntersection)
+				if (nl[ind].IntersectLine (nl[ind+1], 1e-010, point) != Line2.IntersectLineResult.None)
 				{
 					int nd = poly.Points.Add (new Vector2(point));
 				}
@@ -4371,7 +4371,7 @@ namespace Brivelin.CyAEC.Model
 			Poly2Ex result;
 			if (wallContours.ContourCount > 0)
 			{
-				result = Poly2Clipper.Clip (Poly2Clipper.OperationType.Union, new Poly2Ex (outline), wallContours);
+				result = new Poly2Ex (Poly2Clipper.Clip (Poly2Clipper.OperationType.Union, new Poly2Ex (outline), wallContours));
 			}
 			else
 			{
@@ -4505,7 +4505,7 @@ namespace Brivelin.CyAEC.Model
 						contour.Winding = result.Contours[0].Winding;
 					}
 
-					result = Poly2Clipper.Clip (Poly2Clipper.OperationType.Union, result, wallContours);
+					result = new Poly2Ex (Poly2Clipper.Clip (Poly2Clipper.OperationType.Union, result, wallContours));
 				}
 			}
 

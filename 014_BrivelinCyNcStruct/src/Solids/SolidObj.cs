@@ -24,13 +24,31 @@ namespace Brivelin.CyNcStruct.Solids
     /// <summary>
     /// Erzeugendes NC-Objekt; kann null sein.
     /// </summary>
-    internal NcBaseSolid mNcRef;
+    public NcBaseSolid mNcRef;
     /// <summary>
     /// Zusatzinformation des Erzeugers.
     /// </summary>
     internal object mTag;
 
     #endregion Field
+
+    /// <summary>
+    /// Zusatzinformation des Erzeugers.
+    /// </summary>
+    public object Tag
+    {
+      get { return this.mTag; }
+      set { this.mTag = value; }
+    }
+
+    /// <summary>
+    /// Der NC-Knoten, aus dem ein Solid des Baumes entstand (sein Tag ist dessen SolidObj); sonst null.
+    /// </summary>
+    public static NcNode GetNcNodeRef(Solid solid)
+    {
+      SolidObj obj = (solid == null) ? null : solid.Tag as SolidObj;
+      return (obj == null) ? null : obj.mNcRef as NcNode;
+    }
 
     #region Constructor
 

@@ -297,7 +297,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
             {
                 // View updates are paused during the replace. The finally block turns them back on
                 // only if this call paused them.
-                hasViewmans = Document.DisableAllViewMans(ViewManEnableToggleFlags.SetInvalid);
+                hasViewmans = Document.DisableAllViewMans(ViewManEnableToggleFlags.None);
                 
                 Vector3 p1 = P1;
                 Vector3 p2 = P2;
@@ -337,7 +337,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                 {
                     // Rafters that belong to a crease are made by the crease, so they take its
                     // rafter section and name.
-                    currentBeam = rafterCrease.T(Document, beamMatrix, AxisLength, beamProps);
+                    currentBeam = rafterCrease.CreateRafter(Document, beamMatrix, AxisLength, beamProps);
                 }
                 
                 if (currentBeam != null)
@@ -354,17 +354,17 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                         {
                             currentBeam = new BeamRafter(Document, beamMatrix, AxisLength, beamProps);
                             currentBeam.ConstructSolidGeometry();
-                            currentBeam.AddUndoEntry(Document.UndoMode.LocalOnly, CyCore.UndoRedo.UndoManager.UndoType.Individual);
+                            currentBeam.AddUndoEntry(Document.UndoMode.None, CyCore.UndoRedo.UndoManager.UndoType.Changed);
 
                             currentBeam.InsertTreeToDocument(TreeArgs.defaultTreeArgs, foil, true);
                         }
                         else
                         {
                             //Rafter ersetzen
-                            BeamRafter realBeam = rafterCrease.T(Document, beamMatrix, AxisLength, beamProps);
+                            BeamRafter realBeam = rafterCrease.CreateRafter(Document, beamMatrix, AxisLength, beamProps);
                             // The crease is recorded for undo before it is removed and rebuilt.
                             // The undo entry must exist before the tree changes.
-                            TreeUndoEntry locTA = new TreeUndoEntry(document, CyCore.UndoRedo.UndoManager.UndoType.Composite, undoText);
+                            TreeUndoEntry locTA = new TreeUndoEntry(document, CyCore.UndoRedo.UndoManager.UndoType.Model, undoText);
                             locTA.AddUndoElement(rafterCrease);
                             locTA.CloseEntry();
 
@@ -382,7 +382,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                             {
                                 RafterPlacement il = ray.Tag as RafterPlacement;
                                 BaseNcBeamProperties trimmerProps = new BaseNcBeamProperties(il.Rafter.BeamProperties, il.Node);
-                                BeamRafter trimmer = rafterCrease.T(document, trimmerProps);
+                                BeamRafter trimmer = rafterCrease.CreateRafter(document, trimmerProps);
                                 trimmer.Document = Document;
                                 trimmer.ConstructSolidGeometry();
                                 // Both trimmers and jack rafters are added under the surface. The
@@ -692,7 +692,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
             UpdateAllViews(ViewUpdateReason.WorkPlaneChange);
 
             // Cancel the current command (i.e. dialog).
-            Brivelin.CyCore.Tools.Tool currentCommand = document.ToolStack.Pop(Tool.Result.Aborted);
+            Brivelin.CyCore.Tools.Tool currentCommand = document.ToolStack.Pop(Tool.Result.Abort);
         }
 
         /// <summary>
@@ -705,7 +705,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
             if (e.KeyCode == Keys.Escape)
             {
                 // Cancel the current command (i.e. dialog).
-                return Brivelin.CyCore.Tools.Tool.Result.Cancelled;
+                return Brivelin.CyCore.Tools.Tool.Result.Abort;
             }
             // Placement keys only act once at least one point has been picked. The cursor is
             // redrawn only when a key changed a placement setting.

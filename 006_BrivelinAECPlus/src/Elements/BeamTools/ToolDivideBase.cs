@@ -4,6 +4,7 @@ using System.Windows.Forms;
 
 using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
+using Cursor = Brivelin.CyCore.Cursors.Cursor;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.UndoRedo;
@@ -296,7 +297,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
             bool viewman = false;
             try
             {
-                viewman = Document.DisableAllViewMans( ViewManEnableToggleFlags.modified );
+                viewman = Document.DisableAllViewMans( ViewManEnableToggleFlags.None );
 
                 // Same composition order as GetBeamMatrix: first the local edge frame, then the
                 // reference plane.
@@ -392,7 +393,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 
                             baseBeamarea.AddChildElement( ae, false );
                         }
-                        baseBeamarea.AddUndoEntry( Document.UndoMode.UndoForUser, UndoManager.UndoType.New );
+                        baseBeamarea.AddUndoEntry( Document.UndoMode.CreateItem, UndoManager.UndoType.Inserted );
                         baseBeamarea.InsertTreeToDocument( TreeArgs.defaultTreeArgs, foil, true );
                     }
                     // Use Enhance Carpentry Function
@@ -404,7 +405,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                         // is removed or rebuilt, so that one undo restores the previous structure.
                         // With the carpentry plugin the whole shape is captured, and without it
                         // only the crease.
-                        TreeUndoEntry treeUndoEntry = new TreeUndoEntry( document, UndoManager.UndoType.Replacement, undoText );
+                        TreeUndoEntry treeUndoEntry = new TreeUndoEntry( document, UndoManager.UndoType.Replace, undoText );
                         if ( existCarpPlugin )
                             treeUndoEntry.AddUndoElement( sShape );
                         else
@@ -442,7 +443,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                         {
                             RafterPlacement rafterTag = ray.Tag as RafterPlacement;
                             BaseNcBeamProperties xlProps = new BaseNcBeamProperties( rafterTag.Rafter.BeamProperties, rafterTag.Node );
-                            BeamRafter beamrafter = bCrease.T( document, xlProps );
+                            BeamRafter beamrafter = bCrease.CreateRafter( document, xlProps );
                             beamrafter.Document = Document;
                             beamrafter.ConstructSolidGeometry();
                             baseBeamarea.AddChildElement( beamrafter, false );

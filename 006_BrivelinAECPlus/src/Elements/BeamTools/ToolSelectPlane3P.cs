@@ -6,6 +6,7 @@ using Brivelin.AECPlus.Tools;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
+using Cursor = Brivelin.CyCore.Cursors.Cursor;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
@@ -97,7 +98,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 		public override void Menu_ExitClick(object sender, EventArgs e)
 		{
 			base.Menu_ExitClick(sender, e);
-			this.Document.ToolStack.Pop(Tool.Result.Removed);
+			this.Document.ToolStack.Pop(Tool.Result.Exit);
         }
 
 		private void AddGraphicsToCursor()

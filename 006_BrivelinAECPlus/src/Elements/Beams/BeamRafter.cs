@@ -343,11 +343,11 @@ namespace Brivelin.AECPlus.Elements.Beams
         {
             // A rafter accepts stretching, rotation, screwing, movement and entry; copy and delete
             // are not accepted here.
-            if (FlagSet.AnyFlagsSet(modification, Modifications.Stretching | Modifications.Rotation | Modifications.Screwing))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.Stretch | Modifications.Rotate | Modifications.Screwing))
             {
                 return true;
             }
-            if (FlagSet.AnyFlagsSet(modification, Modifications.Movement))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.Move))
             {
                 return true;
             }
@@ -475,8 +475,8 @@ namespace Brivelin.AECPlus.Elements.Beams
                     sparren.Add(this);
                     // These two calls on the crease come before the structure is queried and must
                     // stay in this order ahead of P.
-                    roofCrease.EL();
-                    roofCrease.VL();
+                    roofCrease.ComputeRoofSurfaceParameters();
+                    roofCrease.CalcCurrentMatrix();
                     // Only this rafter is passed in, and only the first resulting ray is used.
                     RayXYZArray raysCenter = structure.P(roofCrease, sparren);
                     if (raysCenter.Rays.Count > 0)

@@ -19,7 +19,6 @@ using Brivelin.CyAEC.Materials;
 using Brivelin.AECPlus.Elements.Common;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.AECPlus.BatiRoof;
-using A = Brivelin.MApp.Akim;
 namespace Brivelin.AECPlus.Elements.Roof {
 	[Serializable]
 	public class BaseRoofSurfacePlate: BaseRoofSurface, IAECTreeElement, ISerializable, ICustomTaskProvider {
@@ -218,7 +217,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
 				// The crease matrix gives the face plane: its origin and its mapped local Z axis
 				// form the point and normal onto which 2D outline points are projected vertically.
 				PlanePN mPlanePN = new PlanePN(mat34.Origin, mat34.MultNormalNotNormalize(new Vector3(0, 0, 1)));
-				Poly2 surPoly2 = RoofSurfaceListData.YL(roofSur);
+				Poly2 surPoly2 = RoofSurfaceListData.GetPoly2FromPoly3(roofSur);
 
 				PlanePN boundPlanePN = mPlanePN;
 				//边界平面法向，应该与此屋面板所对应的parent，或grandparent平面的法向保持一致
@@ -253,7 +252,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
 							}
 							if (roofSur.Holes != null) {
 								foreach (GarmeZoSurface item2 in roofSur.Holes) {
-									Poly2 holePoly2 = RoofSurfaceListData.YL(item2);
+									Poly2 holePoly2 = RoofSurfaceListData.GetPoly2FromPoly3(item2);
 									if (holePoly2 != null && holePoly2.Points.Count > 2) {
 										Poly2Ex holePoly2Ex = new Poly2Ex(holePoly2);
 										Poly2Ex clipPoly2Ex = new Poly2Ex(newPoly2List);
@@ -334,7 +333,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
 							// For outer cladding the soffit outlines are cut out of the face
 							// unless only the outer surface is wanted or there are no soffit
 							// outlines, in which case the whole face is copied.
-							if (options != eVisibleSurfaceOptions.OnlyOuterSurface && soffitPoly2List.Count > 0) {
+							if (options != eVisibleSurfaceOptions.OuterRoof && soffitPoly2List.Count > 0) {
 								outSoffitPoly2List = Poly2Clipper.Clip(Poly2Clipper.OperationType.Difference, new Poly2Ex(outPoly2), soffitPoly2List);
 							} else {
 								outSoffitPoly2List = new Poly2List();

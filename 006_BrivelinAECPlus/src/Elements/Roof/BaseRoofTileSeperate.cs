@@ -95,11 +95,11 @@ namespace Brivelin.AECPlus.Elements.Roof
             IList L_list = this.AddDialogPages(args);
 
             // Prepare the standard set of page dialog extensions.
-            args.PageDialog.DataEventHandling = PageEventHandlingType.NoHandling;
+            args.PageDialog.DataEventHandling = PageEventHandlingType.None;
             // All three handlers are off, so the dialog does not apply data, defaults or previews
             // to this element on its own.
-            args.PageDialog.DefaultsEventHandling = PageEventHandlingType.NoHandling;
-            args.PageDialog.PreviewEventHandling = PageEventHandlingType.NoHandling;
+            args.PageDialog.DefaultsEventHandling = PageEventHandlingType.None;
+            args.PageDialog.PreviewEventHandling = PageEventHandlingType.None;
 
             return L_list;
 
@@ -211,7 +211,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                     {
                         //Register parent roof for undo/redo
                         string undoText = ResourceHelper.GetString(Language.StaticLiterals.docMngrForm_tree_modifyModelElement);
-                        this.objectDocument.DocUndoManager.OpenEntry(UndoManager.UndoType.ModifyElement, undoText);
+                        this.objectDocument.DocUndoManager.OpenEntry(UndoManager.UndoType.Changed, undoText);
                         bool L_bOK = this.objectDocument.DocUndoManager.AddElement(aRoof);
                         return;
                     }
@@ -336,7 +336,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                                 aLine.p1,
                                 aLine.p2,
                                 new LineProperties(),
-                                V2DObjectBehaviorFlags.Dimension | V2DObjectBehaviorFlags.HatchClickable
+                                V2DObjectBehaviorFlags.HasDimensions | V2DObjectBehaviorFlags.HatchClickable
                                 );
                         }
                     }
@@ -666,7 +666,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
                         // Views are paused while all surfaces are updated. The finally block turns
                         // them back on only if this call paused them.
-                        L_ViewMansDisabled = aDoc.DisableAllViewMans(ViewManEnableToggleFlags.NonWYSIWYG);
+                        L_ViewMansDisabled = aDoc.DisableAllViewMans(ViewManEnableToggleFlags.None);
 
                         BaseRoofShape aRoof = surface.FindParent(typeof(BaseRoofShape)) as BaseRoofShape;
                         if (aRoof == null)
@@ -675,7 +675,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                         }
 
                         //Register parent roof for undo/redo
-                        bool beginEntry = aDoc.DocUndoManager.OpenEntry(UndoManager.UndoType.ModifyElement, undoText);
+                        bool beginEntry = aDoc.DocUndoManager.OpenEntry(UndoManager.UndoType.Changed, undoText);
 
                         bool op1 = aDoc.DocUndoManager.AddElement(aRoof);
                         aDoc.DocUndoManager.CloseEntry();
@@ -734,7 +734,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         public override bool IsMutableBy(Modifications modification)
         {
             // Only material application can change this element.
-            if (FlagSet.AnyFlagsSet(modification, Modifications.ApplyMaterial))
+            if (FlagSet.AnyFlagsSet(modification, Modifications.AssignProperties))
                 return true;
             return false;
         }

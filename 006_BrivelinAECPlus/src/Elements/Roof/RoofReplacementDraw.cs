@@ -12,11 +12,12 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyNcStruct.Lib3D;
 using Brivelin.CyGUI.Drawing;
+using Brivelin.CyAEC;
+using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Roof;
 
 using Brivelin.CySolid;
 
-using Infragistics.Win.UltraWinMaskedEdit;
 
 using Brivelin.AECPlus.GeoTools;
 
@@ -303,7 +304,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 {
                     foreach (RayXYZ aLine in aCutLines.Rays)
                     {
-                        aVM.InsertLineSegment(this.aElem, aLine.Org, aLine.End, aProp.RoofPitchLineProps, V2DObjectBehaviorFlags.Select);
+                        aVM.InsertLineSegment(this.aElem, aLine.Org, aLine.End, aProp.RoofPitchLineProps, V2DObjectBehaviorFlags.Selectable);
                     }
                 }
             }

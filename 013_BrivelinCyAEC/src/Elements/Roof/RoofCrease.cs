@@ -54,6 +54,9 @@ namespace Brivelin.CyAEC.Elements.Roof
         BaseObjectCollList mRoofWindowList;
         [NonSerialized]
         RayXYZArray mRafterAxisField;
+        // The crease's surfaces in crease coordinates (CalculatePolygons), from which the rafters are laid.
+        [NonSerialized]
+        Poly3List mLocalPolygons;
 
         #endregion
 
@@ -372,6 +375,214 @@ namespace Brivelin.CyAEC.Elements.Roof
         }
 
         /// <summary>
+        /// The frame of the crease's roof plane (its roof engine crease's); null before one is built.
+        /// </summary>
+        public Matrix34 GetMatrix()
+        {
+            return mCreaseReference == null ? null : mCreaseReference.ComputeMatrix();
+        }
+
+        /// <summary>
+        /// The normal of the crease's roof plane; null before the engine crease is built.
+        /// </summary>
+        public Vector3 GetCreaseNormal()
+        {
+            Matrix34 matrix = GetMatrix();
+            return matrix == null ? null : matrix.MultNormal(new Vector3(0.0, 0.0, 1.0));
+        }
+
+        /// <summary>
+        /// Moves the rafter axes with the roof.
+        /// </summary>
+        public void Transform(Matrix4 m)
+        {
+            if (mRafterAxisField == null)
+                return;
+            foreach (RayXYZ ray in mRafterAxisField.Rays)
+            {
+                Vector3 end = ray.End;
+                ray.Org.Transform(m);
+                end.Transform(m);
+                ray.Dir = end - ray.Org;
+            }
+        }
+
+        /// <summary>
+        /// Takes the crease's surfaces into crease coordinates (x along the eaves, y up the slope),
+        /// each point tagged with its roof edge, for the rafter layout.
+        /// </summary>
+        public void CalculatePolygons()
+        {
+            mLocalPolygons = null;
+            Matrix34 matrix = GetMatrix();
+            if (matrix == null)
+                return;
+            Matrix34 toLocal = Matrix34.Invert(matrix);
+            mLocalPolygons = new Poly3List();
+            for (int i = 0; i < mCreaseReference.GetSurfaceCount(); i++)
+            {
+                GarmeZoSurface surface = mCreaseReference.GetSurface(i);
+                if (surface == null)
+                    continue;
+                Poly3 local = new Poly3();
+                foreach (Vector3 point in surface.Points)
+                {
+                    Vector3 p = toLocal.MultPoint(point);
+                    p.Tag = point as GarmeZoEdge;
+                    local.Points.Add(p);
+                }
+                mLocalPolygons.Add(local);
+            }
+        }
+
+        /// <summary>
+        /// Lays the rafters (RafterAxisField): lines up the slope, at most the rafter's maximum
+        /// distance apart, evenly spread over each surface between its sides less the head
+        /// distance (at least half a rafter), clipped to the surface; each axis carries the pair of
+        /// roof edges it ends at (A.FJ).
+        /// </summary>
+        public void CalculateCreaseParts()
+        {
+            mRafterAxisField = null;
+            Matrix34 matrix = GetMatrix();
+            if (matrix == null || mLocalPolygons == null)
+                return;
+            mRafterAxisField = new RayXYZArray();
+            double half = 0.5 * GetWoodDimension(RoofComponentType.Rafter, false);
+            double spacing = (mRafter != null && mRafter.MaxDistance > half) ? mRafter.MaxDistance : 0.8;
+            double head = Math.Max(half, mRafter != null ? mRafter.HeadDistance : 0.0);
+            foreach (Poly3 poly in mLocalPolygons)
+            {
+                Vector3List points = poly.Points;
+                if (points.Count < 3)
+                    continue;
+                double xmin = double.MaxValue, xmax = double.MinValue;
+                foreach (Vector3 p in points)
+                {
+                    xmin = Math.Min(xmin, p.x);
+                    xmax = Math.Max(xmax, p.x);
+                }
+                double a = xmin + head, b = xmax - head;
+                int count = b > a ? (int)Math.Ceiling((b - a) / spacing - 1E-09) : 0;
+                for (int i = 0; i <= count; i++)
+                {
+                    double x = count == 0 ? 0.5 * (xmin + xmax) : a + i * (b - a) / count;
+                    AddRafters(matrix, points, x);
+                }
+            }
+        }
+
+        // The pieces of the line x = const inside the polygon, as rafter axes in world coordinates.
+        private void AddRafters(Matrix34 matrix, Vector3List points, double x)
+        {
+            System.Collections.Generic.List<double> ys = new System.Collections.Generic.List<double>();
+            System.Collections.Generic.List<GarmeZoEdge> edges = new System.Collections.Generic.List<GarmeZoEdge>();
+            for (int i = 0; i < points.Count; i++)
+            {
+                Vector3 p = points[i], q = points[(i + 1) % points.Count];
+                if ((p.x <= x && q.x > x) || (q.x <= x && p.x > x))
+                {
+                    double y = p.y + (x - p.x) * (q.y - p.y) / (q.x - p.x);
+                    int k = 0;
+                    while (k < ys.Count && ys[k] < y)
+                        k++;
+                    ys.Insert(k, y);
+                    edges.Insert(k, p.Tag as GarmeZoEdge);
+                }
+            }
+            for (int k = 0; k + 1 < ys.Count; k += 2)
+            {
+                RayXYZ ray = new RayXYZ(true, matrix.MultPoint(x, ys[k], 0.0), matrix.MultPoint(x, ys[k + 1], 0.0));
+                ray.Tag = new A.FJ(edges[k], edges[k + 1]);
+                mRafterAxisField.Add(ray);
+            }
+        }
+
+        /// <summary>
+        /// The outline around a roof window for the timber replacement: here the window's hole in
+        /// the crease's surfaces, taken through MInv (world to crease) and then M where given.
+        /// Null if the crease has no such hole.
+        /// </summary>
+        public virtual Poly3 GetReplacementPoly(Matrix34 M, Matrix34 MInv, BaseRoofWindow win)
+        {
+            if (mCreaseReference == null || win == null)
+            {
+                return null;
+            }
+            for (int i = 0; i < mCreaseReference.GetSurfaceCount(); i++)
+            {
+                GarmeZoSurface surface = mCreaseReference.GetSurface(i);
+                if (surface == null || surface.Holes == null)
+                {
+                    continue;
+                }
+                foreach (Poly3 hole in surface.Holes)
+                {
+                    C1Poly3W tagged = hole as C1Poly3W;
+                    if (tagged == null || tagged.Tag != win)
+                    {
+                        continue;
+                    }
+                    Poly3 poly = new Poly3(hole);
+                    if (MInv != null)
+                    {
+                        poly.Transform(new Matrix4(MInv));
+                    }
+                    if (M != null)
+                    {
+                        poly.Transform(new Matrix4(M));
+                    }
+                    return poly;
+                }
+            }
+            return null;
+        }
+
+        /// <summary>
+        /// The saw planes of the rafter heads at the eaves by the rafter's first cut type, in world
+        /// directions: the normal of the head plane (pointing out of the roof), and for cuts of two
+        /// planes the offset from the first plane's point to the second's and the second normal
+        /// (else null). No cut: square to the rafter; vertical; horizontal; pointed and rhombus
+        /// cuts: vertical down to half the rafter height, then horizontal.
+        /// </summary>
+        public bool GetRafterHeadPlaneDirs(out Vector3 headNormal, out Vector3 offset, out Vector3 secondNormal)
+        {
+            headNormal = offset = secondNormal = null;
+            Matrix34 matrix = GetMatrix();
+            if (matrix == null || Rafter == null)
+            {
+                return false;
+            }
+            Vector3 down = Vector3.Normalize(matrix.MultNormalNotNormalize(new Vector3(0.0, -1.0, 0.0)));
+            Vector3 outward = Vector3.Normalize(new Vector3(down.x, down.y, 0.0));
+            offset = new Vector3(0.0, 0.0, 0.0);
+            switch (Rafter.CutType1)
+            {
+                case eRafterCutType.eNoCut:
+                    headNormal = down;
+                    break;
+                case eRafterCutType.eHorizontal:
+                    headNormal = new Vector3(0.0, 0.0, -1.0);
+                    break;
+                case eRafterCutType.ePointedBoth:
+                case eRafterCutType.ePointedUp:
+                case eRafterCutType.ePointedDown:
+                case eRafterCutType.eRombusBoth:
+                case eRafterCutType.eRombusVariableBig:
+                case eRafterCutType.eRombusVariableMedium:
+                case eRafterCutType.eRombusVariableSmall:
+                    headNormal = outward;
+                    offset = Vector3.Normalize(matrix.MultNormalNotNormalize(new Vector3(0.0, 0.0, -1.0))) * (0.5 * GetWoodDimension(RoofComponentType.Rafter, true));
+                    secondNormal = new Vector3(0.0, 0.0, -1.0);
+                    break;
+                default:
+                    headNormal = outward;
+                    break;
+            }
+            return true;
+        }
+
+        /// <summary>
         /// The roof windows placed in this crease; null until the first is placed.
         /// </summary>
         public BaseObjectCollList RoofWindowList
@@ -495,6 +706,24 @@ namespace Brivelin.CyAEC.Elements.Roof
                     if (surface != null)
                         surfaces.Add(surface);
                 }
+            }
+            return surfaces;
+        }
+
+        /// <summary>
+        /// The surfaces of the given roof layer (e.g. the cladding's bottom) that belong to this
+        /// crease; empty without a roof.
+        /// </summary>
+        public Poly3List GetSurfaces(GarmeZoStyle layer)
+        {
+            Poly3List surfaces = new Poly3List();
+            AECRoofElement roof = ParentRoof;
+            if (roof == null || layer == null)
+                return surfaces;
+            foreach (Poly3 polygon in roof.GetRoofPolygons(layer))
+            {
+                if (GetCreaseDataRef(polygon) == this)
+                    surfaces.Add(polygon);
             }
             return surfaces;
         }

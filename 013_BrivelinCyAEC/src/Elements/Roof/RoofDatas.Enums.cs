@@ -122,7 +122,7 @@ namespace Brivelin.CyAEC.Elements.Roof
   /// <summary>
   /// OnCeiling is 0 and so is the default for an unset field.
   /// </summary>
-  public enum eSupportingPoint { OnCeiling = 0, OnRafters = 1 };
+  public enum eSupportingPoint { OnCeiling = 0, OnRafters = 1, Column = 2 };
 
   #region ePurlinBurrType
   /// <summary>
@@ -166,7 +166,9 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// <summary> Arc </summary>
 		Arc,
 		/// <summary> Eyebrow </summary>
-		Eyebrow
+		Eyebrow,
+		// name of another version
+		Prismatic
 	}
   #endregion
 
@@ -286,6 +288,8 @@ namespace Brivelin.CyAEC.Elements.Roof
 		EavesHeight_d,
 		DistancetoKerv_r,
 		Distance_a,
-		SupportHeight_h
+		SupportHeight_h,
+		// name of another version
+		Height = SupportHeight_h
 	};
 }

@@ -43,7 +43,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		/// The element takes the given properties object itself, not a copy; this is how the
 		/// settings dialog builds its preview. Later changes to those properties show up here.
 		/// </summary>
-		internal TerrainElementTerrace(TerrainElementTerraceProperties properties) : base(null)
+		internal TerrainElementTerrace(TerrainElementTerraceProperties properties) : base((Brivelin.CyCore.Document)null)
 		{
 			int index	= this.objectProps.Add(properties);
 
@@ -199,7 +199,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			Poly3 poly		= props.Poly;
 			// Reverses a clone, never the stored outline, so the user's point order in the
 			// properties stays unchanged.
-			if (poly.Winding == RotationOrientation.CounterClockWise)
+			if (poly.Winding == Brivelin.CyMath.Util.WindingRule.CounterClockwise)
 			{
 				poly								= (Poly3) poly.Clone();
 				poly.Revert();

@@ -57,7 +57,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		/// Unlike the public constructor, this one keeps the given properties object itself, so the
 		/// element and that object share one state.
 		/// </summary>
-		internal TerrainFormHill(TerrainFormHillProperties defaultProperties) : base(null)
+		internal TerrainFormHill(TerrainFormHillProperties defaultProperties) : base((Brivelin.CyCore.Document)null)
 		{
 			int index = this.objectProps.Add(defaultProperties);
 			defaultProperties.Materials.InstantiateVisuMaterials(true);
@@ -240,8 +240,8 @@ namespace Brivelin.CyAEC.Elements.Terrain
 				int baseIndex = this.visualizationObject.AddChild(Brivelin.MeltaBex.Public.SceneManager.CreateGeometryNode());		
 				
 				// assign some materials
-				this.visualizationObject.GetChild(0).Material = Brivelin.MeltaBex.Public.SceneManager.LoadMaterial(CyAEC.AECConstants.MatControlPointSurface);
-				this.visualizationObject.GetChild(1).Material = Brivelin.MeltaBex.Public.SceneManager.LoadMaterial(CyAEC.AECConstants.MatSurface);
+				this.visualizationObject.GetChild(0).Material = Brivelin.MeltaBex.Public.SceneManager.LoadMaterial(CyAEC.AecConstants.MatControlPointSurface);
+				this.visualizationObject.GetChild(1).Material = Brivelin.MeltaBex.Public.SceneManager.LoadMaterial(CyAEC.AecConstants.MatSurface);
 			}
 			Brivelin.MeltaBex.Public.IGeometryNode geometry = this.visualizationObject.GetChild(0) as Brivelin.MeltaBex.Public.IGeometryNode;
 			Brivelin.MeltaBex.Public.IGeometryNode baseGeometry = this.visualizationObject.GetChild(1) as Brivelin.MeltaBex.Public.IGeometryNode;

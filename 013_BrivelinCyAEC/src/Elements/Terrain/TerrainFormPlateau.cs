@@ -54,7 +54,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
         /// to 0.0.
         /// </summary>
         internal TerrainFormPlateau(TerrainFormPlateauProperties newProps)
-            : base(null)
+            : base((Brivelin.CyCore.Document)null)
         {
             objectProps.Add(newProps);
             newProps.Materials.InstantiateVisuMaterials(true);
@@ -243,7 +243,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 
             // The top surface is triangulated from the height points themselves, so a null
             // heightPoints cannot produce a preview.
-            IVertexTriangle3Enumerator i = TerrainMath.DelauneyTriangulate(heightPoints).GetEnumerator();
+            System.Collections.Generic.IEnumerator<VertexTriangle3> i = TerrainMath.DelauneyTriangulate(heightPoints).GetEnumerator();
             try
             {
 

@@ -5,6 +5,7 @@ using System.Diagnostics;
 using Brivelin.DalraVel;
 using Brivelin.CyCore;
 using Brivelin.CyCore.V2D;
+using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.PlugIn;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Settings ;
@@ -113,7 +114,7 @@ namespace Brivelin.Plugins.C1DxfDwg
 			this.plugInHost.MenuAddEntry( miImportCFloor ) ;
 
 			///Help
-			PlugInMenuEntry miHelpShow = new PlugInMenuEntry( this, ResourceHelper.GetString( "strHelpDXDDWG" ), MenuCategories.Help, SubMenuCategories.HelpManuals, new MenuEntryEventHandler( OnHelpShow_Click ) ) ; 
+			PlugInMenuEntry miHelpShow = new PlugInMenuEntry( this, ResourceHelper.GetString( "strHelpDXDDWG" ), MenuCategories.Help, SubMenuCategories.PlugInHelp, new MenuEntryEventHandler( OnHelpShow_Click ) ) ; 
 			plugInHost.MenuAddEntry ( miHelpShow ) ;
 
 			//register the Symbol as a BaseObject derived class...	
@@ -127,18 +128,18 @@ namespace Brivelin.Plugins.C1DxfDwg
 		{
 			try
 			{
-				ToolBarSettings.StandardBar.snap = eToolBarSetting.ShowAlways ;
-				ToolBarSettings.StandardBar.showLineWidth = eToolBarSetting.ShowAlways ;
-				ToolBarSettings.StandardBar.showGuides = eToolBarSetting.ShowAlways ;
+				ToolBarSettings.StandardBar.snap = eToolBarSetting.visible ;
+				ToolBarSettings.StandardBar.showLineWidth = eToolBarSetting.visible ;
+				ToolBarSettings.StandardBar.showGuides = eToolBarSetting.visible ;
 
-				ToolBarSettings.WindowsBar.new2DView = eToolBarSetting.ShowAlways ;
-				ToolBarSettings.WindowsBar.tabbedMDI = eToolBarSetting.ShowAlways ;
-				ToolBarSettings.WindowsBar.mdiLayoutCascade = eToolBarSetting.ShowAlways ;
-				ToolBarSettings.WindowsBar.mdiLayoutHorizontalTile = eToolBarSetting.ShowAlways ;
-				ToolBarSettings.WindowsBar.mdiLayoutVerticalTile = eToolBarSetting.ShowAlways ;
-				ToolBarSettings.WindowsBar.savePicture = eToolBarSetting.ShowAlways ;
+				ToolBarSettings.WindowsBar.new2DView = eToolBarSetting.visible ;
+				ToolBarSettings.WindowsBar.tabbedMDI = eToolBarSetting.visible ;
+				ToolBarSettings.WindowsBar.mdiLayoutCascade = eToolBarSetting.visible ;
+				ToolBarSettings.WindowsBar.mdiLayoutHorizontalTile = eToolBarSetting.visible ;
+				ToolBarSettings.WindowsBar.mdiLayoutVerticalTile = eToolBarSetting.visible ;
+				ToolBarSettings.WindowsBar.savePicture = eToolBarSetting.visible ;
 
-				ToolBarSettings.ModificationBar.modificationCategories = eToolBarSetting.ShowAlways ;
+				ToolBarSettings.ModificationBar.modificationCategories = eToolBarSetting.visible ;
 			}
 			catch( Exception E )
 			{

@@ -4,26 +4,13 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Graphics3D;
-using Brivelin.CyCore.Styles;
 using Brivelin.CyCore.Tools;
-using Brivelin.CyCore.UI;
-using Brivelin.CyCore.Utils;
 using Brivelin.CyCore.V2D;
-using Brivelin.CyCore.V3D;
-using Brivelin.CyCore.Attributes;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.PrilaZo;
 using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
-using Brivelin.CyGUI.Cursors;
-using Brivelin.CyGUI.Docking;
-using Brivelin.CyGUI.Editors;
-using Brivelin.CyGUI.Forms;
-using Brivelin.CyGUI.GridView;
-using Brivelin.CyGUI.InfGrid;
-using Brivelin.AECPlus.Forms.AECAttributes;
-using Brivelin.AECPlus.MagicFill;
 using A;
 using C = A.KB;
 
@@ -38,13 +25,13 @@ namespace Brivelin.Plugins.C1DxfDwg
         private readonly BaseObject scaledObject;
 
         public ToolScaleC1DxfSymbol(BaseObject objectToScale, string undoText)
-            : base(objectToScale.Document, objectToScale.Foil, undoText, null, Tool.ExclusiveMode.All)
+            : base(objectToScale.Document, objectToScale.Foil, undoText, null, Tool.ExclusiveMode.Exclusive)
         {
             // Points may be picked off the working plane, so the measured length is a full 3D
             // distance.
             this.restrictToWorkingPlane = false;
             this.scaledObject = objectToScale;
-            this.cursor = new CursorStandard(this, CursorStandard.CursorType.Zoom_3D);
+            this.cursor = new CursorStandard(this, CursorStandard.CursorType.RubberLine);
         }
 
         protected override Result TransferPoint(Vector3 point)
@@ -67,7 +54,7 @@ namespace Brivelin.Plugins.C1DxfDwg
                     ScaleDlg scaleDlg = new ScaleDlg(num);
                     if (scaleDlg.ShowDialog() != DialogResult.OK)
                     {
-                        return Result.Aborted;
+                        return Result.Abort;
                     }
 
                     // The update flag from InitializeUpdate must be passed back to FinalizeUpdate;
@@ -107,7 +94,7 @@ namespace Brivelin.Plugins.C1DxfDwg
             catch (Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
-                return Result.Aborted;
+                return Result.Abort;
             }
         }
     }

@@ -34,7 +34,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			// Solid stairs keep a minimum distance between the last step and a landing, which
 			// depends on rise, going and slab thickness.
-			return SolidStaircase.ComputeMinOffset(onStart,stepHeight,going,thickness);
+			return A.SR.CalculateSlopeOffset(onStart,stepHeight,going,thickness);
 		}
 		/// <summary>
 		/// Berechnung der Feststoffgeometrie der L-Treppe.
@@ -54,9 +54,9 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				/// Solidelement erstellen
 				for (CurveBaseEle run = elem[0]; run != null; run = run.mNextElement)
 				{
-					if (run is XrElement)
+					if (run is A.LinearStairCurve)
 					{
-						XrElement	xr				= run as XrElement;
+						A.LinearStairCurve	xr				= run as A.LinearStairCurve;
 						SolidCollList sc			= (xr.mTag as StaircaseBase).CreateSolids();
 						if (sc != null)
 							sl.AddRange(sc);
@@ -66,7 +66,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				for (CurveBaseEle run = elem[0]; run != null; run = run.mNextElement)
 				{
 					// Ist es ein Podestelement
-					if (run is NrElement)
+					if (run is A.ArcStairCurve)
 					{
 						LandingElement arc			= run.Tag as LandingElement;
 						Poly2 ret2					= arc.GetPoly2(this);
@@ -110,12 +110,12 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							sl.Add(solid);
 
 							// suche nach der folgenden treppe
-							XrElement f							= run.mNextElement as XrElement;
+							A.LinearStairCurve f							= run.mNextElement as A.LinearStairCurve;
 							if (f != null)
 							{
-								SolidStaircase st			= f.Tag as SolidStaircase;
+								A.SR st			= f.Tag as A.SR;
 								// finale Podestkante ist noch am Ende zu beschneiden
-								if (st != null && st.mSolid != null)
+								if (st != null && st.mFlightPanel != null)
 								{
 									// A box of stair width plus 1.0 and height 1.0, set right
 									// below the landing underside at the start of the next flight,
@@ -136,17 +136,17 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 										arc.mLevelZ - this.mProps.FlightpanelThickness
 										- this.mProps.StepThickness - h);
 
-									st.mSolid.Difference(f2);
+									st.mFlightPanel.Difference(f2);
 								}
 							}
 
 							// suche nach der letzten treppe im vorgaenger-arc
-							XrElement p							= run.mPrevElement as XrElement;
+							A.LinearStairCurve p							= run.mPrevElement as A.LinearStairCurve;
 							if (p != null)
 							{
-								SolidStaircase st				= p.Tag as SolidStaircase;
+								A.SR st				= p.Tag as A.SR;
 								// finale Podestkante ist noch am Ende zu beschneiden
-								if (st != null && st.mSolid != null)
+								if (st != null && st.mFlightPanel != null)
 								{
 									// The flight before the landing is cut by the difference
 									// polygon from the panel underside upwards, so that it ends at
@@ -160,7 +160,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						
 									ret3.Closed						= true;
 									f2.Sweep(ret3,verts,mProps.mMatFlightpanelID,mProps.mMatFlightpanelID,mProps.mMatFlightpanelID);
-									st.mSolid.Difference(f2);
+									st.mFlightPanel.Difference(f2);
 								}
 							}
 						}
@@ -194,13 +194,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				if (holeFirst != null)
 				{
 					// links anhaengen.
-					(this.Flights[0] as SolidStaircase).mSolid.Difference(holeFirst);
+					(this.Flights[0] as A.SR).mFlightPanel.Difference(holeFirst);
 				}
 
 				if (holeLast != null)
 				{
 					// rechts anhaengen.
-					(this.Flights[this.Flights.Length - 1] as SolidStaircase).mSolid.Difference(holeLast);
+					(this.Flights[this.Flights.Length - 1] as A.SR).mFlightPanel.Difference(holeLast);
 				}
 			}
 			catch (Exception ex)

@@ -6,7 +6,7 @@ using A;
 using GarmeZo;
 
 namespace Brivelin.CyAEC.Elements.Stair.StairMath {
-    public class StairCurve {
+    public partial class StairCurve {
         private double length;
         private double position;
         private double distance;
@@ -170,6 +170,16 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 if (i > 0) {
                     ele.mPrevElement = elements[i - 1];
                 }
+            }
+        }
+
+        // Parameter neu berechnen: Elemente verketten, Startpositionen und Gesamtlaenge
+        internal void Calc() {
+            LinkElements();
+            length = 0.0;
+            foreach (CurveBaseEle ele in elements) {
+                ele.SetStartX(length);
+                length = length + ele.GetElemLenght();
             }
         }
 
@@ -364,7 +374,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         //-------------------- Hilfsmethoden 
 
         // Winkel zwischen 2 Strecken
-        internal double dGetAngle(MJ SC1, MJ SC2) {
+        internal static double dGetAngle(MJ SC1, MJ SC2) {
             double dPI2 = Math.PI * 2;
             double dDelX = SC1.XL - SC1.OL;
             double dDelY = SC1.IL - SC1.NL;
@@ -417,7 +427,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             return dPres;
         }
 
-        internal double GetRadius(double dR, double dA) {
+        internal static double GetRadius(double dR, double dA) {
             double dPres = 0;
             if (Util.Abs(dA - Math.PI) < 1e-8) {
                 return 0;
@@ -600,8 +610,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal bool dAskLW(ArcStairCurve wr1, ArcStairCurve wr2, out MJ dl1) {
             dl1 = new MJ();
 
-            Vector2 wr1e = new Vector2(wr1.O);
-            Vector2 wr2a = new Vector2(wr2.O);
+            Vector2 wr1e = new Vector2(wr1.Center);
+            Vector2 wr2a = new Vector2(wr2.Center);
             Vector2 pm = new Vector2();
 
             MJ dl1a = new MJ();
@@ -851,7 +861,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             if (Util.Abs(pArc.mRadius) < 1e-8) {
                 return false;
             }
-            SCN.p1.CopyValuesFrom(pArc.O);
+            SCN.p1.CopyValuesFrom(pArc.Center);
             if (!pArc.GetPositionXY(pArc.mLength / 2.0, ref SCN.p2)) {
                 return false;
             }
