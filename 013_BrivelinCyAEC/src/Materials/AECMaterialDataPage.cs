@@ -108,6 +108,16 @@ namespace Brivelin.CyAEC.Materials
 			PostInitialize();
 		}
 
+		/// <summary>
+		/// A pre-initialized page (AddDialogPages) builds its controls when the dialog first shows it.
+		/// </summary>
+		public override void PostInitialize()
+		{
+			bool wasPreInitialized = preInitialized;
+			base.PostInitialize();
+			if (wasPreInitialized) InitializeComponent();
+		}
+
 		#endregion
 
 		#region Override Methods
