@@ -130,6 +130,11 @@ namespace Brivelin.CyNcStruct.CAM
             return sol;
         }
 
+        /// <summary>Grundlage der Sägeschnitte (006's Nutschnitt): der Ort locPt.</summary>
+        public class ParaBaseSaw : CncBasePara
+        {
+        }
+
         /// <summary>
         /// Konvexes Profil am Balkenkopf (Pfettenkopf): gerundet durch einen Zylinder vom Radius
         /// dRadius quer zum Balken, der die Stirn in halber Profilhöhe berührt; weggesägt wird,
