@@ -19,7 +19,7 @@ namespace Brivelin.AECPlus
 		/// The default border fill is transparent, so no border fill shows unless a caller replaces
 		/// it.
 		/// </summary>
-		public FillProperties borderFill = new FillProperties(FillStyle.Transparent, Color.White);
+		public FillProperties borderFill = new FillProperties(FillStyle.Empty, Color.White);
 		
 		/// <summary>
 		/// The distance and position fields keep their defaults of 0.5 until a caller sets them.

@@ -25,6 +25,11 @@ namespace Brivelin.CyNcStruct
         PlaneYZ = 12,
         SOLIDBOARD = 13,
         STOKE = 14,
-        CondenserMode = 15
+        CondenserMode = 15,
+        // Bezugsseiten der CAM-Parameter von 006.
+        RP_GEO = 16,
+        Face = 17,
+        Plan_XZ = 18,
+        eFirstPlane = 19
     }
 }

@@ -9,7 +9,7 @@ namespace Infragistics.Win
 {
     public enum GradientStyle { Default, None, Vertical, Horizontal, BackwardDiagonal, ForwardDiagonal, Elliptical, Rectangular, Circular, VerticalBump, HorizontalBump, GlassTop20, GlassTop37, GlassTop50 }
     public enum GradientAlignment { Default, Element, Client, Form, Container }
-    public enum UIElementButtonStyle { Default, Button, Button3D, Borderless, Flat, Office2003ToolbarButton, Office2003Toolbar, Office2007RibbonButton, PopupBorderless, Popup, ScenicRibbonButton, WindowsXPButton, WindowsVistaButton, Button3DOldStyle, FlatBorderless, PopupSoft, Office2010Button, Office2013Button, VisualStudio2005StandardToolbar, VisualStudio2005Button }
+    public enum UIElementButtonStyle { Default, Button, Button3D, Borderless, Flat, Office2003ToolbarButton, Office2003Toolbar, Office2007RibbonButton, PopupBorderless, Popup, ScenicRibbonButton, WindowsXPButton, WindowsVistaButton, Button3DOldStyle, FlatBorderless, PopupSoft, Office2010Button, Office2013Button, VisualStudio2005StandardToolbar, VisualStudio2005Button, WindowsXPCommandButton }
     public enum DropDownStyle { Default, DropDown, DropDownList }
 
     /// <summary>One item of an option set or value list: a value with its display text.</summary>

@@ -490,7 +490,7 @@ namespace Brivelin.AECPlus.Tools
 		public override Tool.Result OnMouseUp(object sender, MouseEventArgs e, IViewMapGeo viewMap, ContextMenu contextMenu)
 		{
 			// All views are redrawn before the base class handles the release.
-			UpdateAllViews(ViewUpdateReason.Redraw);
+			UpdateAllViews(ViewUpdateReason.InvalidateView);
 			return base.OnMouseUp(sender, e, viewMap, contextMenu);
 		}
 		#endregion

@@ -14,7 +14,7 @@ namespace Brivelin.AECPlus.Tools
     public class ToolRectOnPlane : ToolMulti3D
     {
         public ToolRectOnPlane(Document doc, BFoil foil, string undoText,  Brivelin.CyCore.Cursors.Cursor cursor) :
-            base(doc,foil,undoText,cursor,ExclusiveMode.Autoselect,ToolPolygon.PolyType.Rec)
+            base(doc,foil,undoText,cursor,ExclusiveMode.Autoselect,ToolPolygon.PolyType.Closed)
         {
               // The first click must be able to land outside the working plane, since it picks the
               // reference plane.

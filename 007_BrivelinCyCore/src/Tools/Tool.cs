@@ -52,7 +52,9 @@ namespace Brivelin.CyCore.Tools
       public enum ExclusiveMode
       {
          Exclusive,
-         Nestable
+         Nestable,
+         // 006's rectangle tool
+         Autoselect
       }
 
       public enum Result

@@ -35,7 +35,7 @@ namespace Brivelin.AECPlus.NcStruct.Solids {
 		public M.Geo3D.Line3 GetLine() {
 			int tansId = 0;
 			try {
-				M.Matrix34 globMatrix = ComputeGlobalMatrix(ref tansId);
+				M.Matrix34 globMatrix = ComputeGlobalMatrix(out tansId);
 				double dLenZ = Parameter[0].mVal.dVal / 2.0;
 				M.Vector3 v1 = new M.Vector3(0.0, 0.0, -dLenZ);
 				M.Vector3 v2 = new M.Vector3(0.0, 0.0, dLenZ);

@@ -18,7 +18,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.HouseLapJoints
         /// Every feature here copies this into RefPageTyp, so changing the default changes the
         /// reference face of all of them.
         /// </summary>
-        public eRefPageTyp refPage = eRefPageTyp.pRefCrossSection;
+        public eRefPageTyp refPage = eRefPageTyp.BeamY_Z;
         /// <summary>
         /// Stored as an int and passed unchanged into the "Splinter Free" parameter.
         /// </summary>

@@ -13,7 +13,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LogJoinery
         /// <summary>
         /// The reference page starts as EndCross0 unless a subclass or caller sets it.
         /// </summary>
-        public eRefPageTyp refPage = eRefPageTyp.EndCross0;
+        public eRefPageTyp refPage = eRefPageTyp.eFront;
 
         public ParaBaseLogJoinery() : base() 
         {      
