@@ -312,6 +312,45 @@ namespace Brivelin.CyNcStruct
             return false;
         }
 
+        /// <summary>Das Solidobjekt des Balkenquaders, null solange es nicht gebaut ist.</summary>
+        public SolidObj boxObject
+        {
+            get
+            {
+                NcBaseSolid box = this.GetSolid(0);
+                return (box != null) ? box.SolidObject : null;
+            }
+        }
+
+        /// <summary>
+        /// Quader des Balkens in seinem eigenen System (Mitte im Ursprung) aus seinen Maßen, ob sein
+        /// Solid gebaut ist oder nicht (noSolid); matrix führt ihn in Weltkoordinaten.
+        /// </summary>
+        public bool BeamGetLocalBox(bool noSolid, out Vector3 min, out Vector3 max, out Matrix34 matrix)
+        {
+            double l, w, h;
+            min = max = null;
+            if (!GetBeamBox(true, out l, out w, out h, out matrix)) return false;
+            min = new Vector3(-0.5 * l, -0.5 * w, -0.5 * h);
+            max = new Vector3(0.5 * l, 0.5 * w, 0.5 * h);
+            return true;
+        }
+
+        /// <returns>true für einen Schnittknoten (Differenz mit dem Vaterknoten).</returns>
+        public bool CNC_IsCutNode()
+        {
+            return this.BooleanOperation == eBooleanOperation.eDifference;
+        }
+
+        /// <returns>true für einen Schnittknoten am Balkenende end (0 Anfang, 1 Ende) seines Vaters.</returns>
+        public bool CNC_IsCutNode(int end)
+        {
+            NcNode beam = this.ParentBaseObj as NcNode;
+            if (!CNC_IsCutNode() || beam == null || beam.GetSolid(0) as SolidBrick == null) return false;
+            Matrix34 m = this.ComputeGlobalMatrix();
+            return beam.BeamIsPointOnBegin(new Vector3(m[9], m[10], m[11])) == (end == 0);
+        }
+
         /// <returns>true, wenn point näher am Anfang als am Ende des Balkens liegt.</returns>
         public bool BeamIsPointOnBegin(Vector3 point)
         {

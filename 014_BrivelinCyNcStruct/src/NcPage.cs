@@ -82,6 +82,25 @@ namespace Brivelin.CyNcStruct
             matrixInvers = Matrix34.Invert(matrix);
         }
 
+        /// <returns>Die Seitennummer als Bezugsseite.</returns>
+        public static eRefPageTyp Page(int page)
+        {
+            return (eRefPageTyp)page;
+        }
+
+        /// <returns>Die Längsseite des Balkens, die in der Welt nach unten zeigt.</returns>
+        public static eRefPageTyp GetBottomPage(NcNode node)
+        {
+            eRefPageTyp bottom = eRefPageTyp.eBottom;
+            double lowest = double.MaxValue;
+            foreach (eRefPageTyp typ in new eRefPageTyp[] { eRefPageTyp.eLeft, eRefPageTyp.eBottom, eRefPageTyp.eRight, eRefPageTyp.eTop })
+            {
+                double z = new NcPage(node, typ).matrix.MultNormal(new Vector3(0, 0, 1)).z;
+                if (z < lowest) { lowest = z; bottom = typ; }
+            }
+            return bottom;
+        }
+
         /// <returns>Die Linie längs der Seite (x von 0 bis sizeX) bei y, z.</returns>
         public RayXYZ GetRay(double y, double z)
         {

@@ -133,6 +133,8 @@ namespace Brivelin.CyNcStruct.CAM
         /// <summary>Grundlage der Sägeschnitte (006's Nutschnitt): der Ort locPt.</summary>
         public class ParaBaseSaw : CncBasePara
         {
+            /// <summary>Seite des Schnitts: 1 am Anfang des Balkens, sonst am Ende.</summary>
+            public int RL;
         }
 
         /// <summary>

@@ -644,7 +644,7 @@ namespace DortaRo.Elements.BarElements
                 {
                     Vector3 localLowerLeft = null, localUpperRight = null;
                     Matrix34 mat = null;
-                    bool bOK = node.BeamGetLocalBox(node.SolidObject == null, ref localLowerLeft, ref localUpperRight, ref mat);   // get local rectangle
+                    bool bOK = node.BeamGetLocalBox(node.SolidObject == null, out localLowerLeft, out localUpperRight, out mat);   // get local rectangle
                     if (bOK)
                     {
                         return localUpperRight - localLowerLeft;
