@@ -189,6 +189,20 @@ namespace Brivelin.CyNcStruct
         }
 
         /// <summary>
+        /// Sägt den Balken an plane ab wie oben (ohne Versatz) und gibt den Schnitt als para zurück
+        /// (neu, wenn null): locPt der Punkt in Koordinaten der Oberseite, RL 1 am Anfang, sonst 0.
+        /// </summary>
+        /// <returns>para, oder null, wenn nicht gesägt wurde.</returns>
+        public Brivelin.CyNcStruct.CAM.CncSaws.ParaBaseSaw BeamTrimOnPlane(Vector3 point, PlanePN plane, Brivelin.CyNcStruct.CAM.CncSaws.ParaBaseSaw para)
+        {
+            if (point == null || !BeamTrimOnPlane(point, plane, 0.0)) return null;
+            if (para == null) para = new Brivelin.CyNcStruct.CAM.CncSaws.ParaBaseSaw();
+            para.locPt = new NcPage(this, eRefPageTyp.eTop).matrixInvers.MultPoint(point);
+            para.RL = BeamIsPointOnBegin(point) ? 1 : 0;
+            return para;
+        }
+
+        /// <summary>
         /// Platte: die Kontur contour (in x, y von matrix) um thickness in Richtung direction gezogen.
         /// </summary>
         public NcNode CreateSlabNode(bool withBeams, string name, Matrix34 matrix, Poly2 contour, Vector3 direction, double thickness, int matID)
