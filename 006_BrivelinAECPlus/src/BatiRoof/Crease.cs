@@ -2254,6 +2254,11 @@ namespace Brivelin.AECPlus.BatiRoof
 			}
  		}
  		
+ 		public override System.Collections.IEnumerable GetTiePieces()
+ 		{
+ 			return mTiePieces;
+ 		}
+
  		public TiePieceCollection TiePieces
  		{
  			get

@@ -11,6 +11,7 @@ using Brivelin.CyGUI.Base;
 using Brivelin.CyNcStruct.Lib3D;
 
 using GarmeZo;
+using Brivelin.CyAEC.Elements.Openings;
 
 namespace Brivelin.CyAEC.Elements.Roof
 {
@@ -536,6 +537,86 @@ namespace Brivelin.CyAEC.Elements.Roof
                 }
             }
             return null;
+        }
+
+        /// <summary>
+        /// Moves the window holes of the crease's local surfaces (MInv: world to crease) to the
+        /// rafters given in crease-local coordinates; each hole tagged with its window in turn.
+        /// </summary>
+        public bool ReplacementHoleMoveCoordinatesNearRafters(Matrix34 MInv, Poly3List surfaces, RayXYZArray locAxisRays)
+        {
+            foreach (GarmeZoSurface surface in surfaces)
+            {
+                if (surface.Holes == null)
+                    continue;
+                foreach (GarmeZoSurface hole in surface.Holes)
+                {
+                    if (hole.Tag is BaseRoofWindow)
+                        ReplacementHoleMoveCoordinatesNearRafter(hole, locAxisRays);
+                }
+            }
+            return true;
+        }
+
+        /// <summary>
+        /// One window hole moved to the rafters: the plain crease leaves it as it is.
+        /// </summary>
+        protected virtual void ReplacementHoleMoveCoordinatesNearRafter(GarmeZoSurface winHole, RayXYZArray locAxisRays)
+        {
+        }
+
+        /// <summary>
+        /// The points of poly appended to the hole as its edges (closed).
+        /// </summary>
+        public static void ReplacementHoleAddEdges(Poly3 poly, GarmeZoSurface hole)
+        {
+            foreach (Vector3 p in poly.Points)
+                hole.Add(new GarmeZoEdge(p.x, p.y, p.z, new GarmeZoEdgeInfo(hole, 0)));
+            hole.Closed = true;
+        }
+
+        /// <summary>
+        /// True if a rafter axis along local Y (crease-local rays) runs through the hole's width.
+        /// </summary>
+        public bool IsInsideReplacementPoints(Poly3 hole, RayXYZArray locAxisRays)
+        {
+            BBox3 box = hole.GetBBox();
+            for (int i = 0; i < locAxisRays.Count; i++)
+            {
+                RayXYZ ray = locAxisRays.Item(i);
+                if (Math.Abs(ray.Dir.x) <= 0.0001 && ray.Org.x > box.min.x && ray.Org.x < box.max.x)
+                    return true;
+            }
+            return false;
+        }
+
+        /// <summary>
+        /// The extra room the trimmers need around a window for its reveals over the trimmer
+        /// height (as the window's UpdateReveals widens its profile): angled sides by the sine of
+        /// their angle, a horizontal top or vertical bottom by the crease's pitch.
+        /// </summary>
+        public static void GetTrimmerSpaces(BaseRoofWindow win, double height, ref double left, ref double right, ref double top, ref double bottom)
+        {
+            BaseRoofWindowProperties props = win.RoofWindowProps;
+            int[] types = props.RevealTypes;
+            double[] angles = props.RevealAngles;
+            double pitch = win.ParentRoofCrease.Pitch;
+            left = types[(int)BaseRoofWindowProperties.RevealSide.Left] == 1 ? Util.Sin(angles[(int)BaseRoofWindowProperties.RevealSide.Left]) * height : 0.0;
+            right = types[(int)BaseRoofWindowProperties.RevealSide.Right] == 1 ? Util.Sin(angles[(int)BaseRoofWindowProperties.RevealSide.Right]) * height : 0.0;
+            top = types[(int)BaseRoofWindowProperties.RevealSide.Top] == 1 ? Util.Sin(angles[(int)BaseRoofWindowProperties.RevealSide.Top]) * height : 0.0;
+            if (props.RevealTopHorizontal)
+                top = height / Util.Tan(pitch);
+            bottom = types[(int)BaseRoofWindowProperties.RevealSide.Bottom] == 1 ? Util.Sin(angles[(int)BaseRoofWindowProperties.RevealSide.Bottom]) * height : 0.0;
+            if (props.RevealBottomVertical)
+                bottom = height * Util.Tan(pitch);
+        }
+
+        /// <summary>
+        /// The crease's tie pieces (none here; the timber crease holds them).
+        /// </summary>
+        public virtual System.Collections.IEnumerable GetTiePieces()
+        {
+            return new object[0];
         }
 
         /// <summary>
