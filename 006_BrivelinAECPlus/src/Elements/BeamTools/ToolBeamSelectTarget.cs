@@ -2,6 +2,7 @@ using System;
 using System.Windows.Forms;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.CyCore;
+using Application = Brivelin.CyCore.Application;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
 using Cursor = Brivelin.CyCore.Cursors.Cursor;

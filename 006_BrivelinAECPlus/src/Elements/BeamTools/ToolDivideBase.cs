@@ -3,6 +3,7 @@ using System.Windows;
 using System.Windows.Forms;
 
 using Brivelin.CyCore;
+using Application = Brivelin.CyCore.Application;
 using Brivelin.CyCore.Cursors;
 using Cursor = Brivelin.CyCore.Cursors.Cursor;
 using Brivelin.CyCore.Tools;

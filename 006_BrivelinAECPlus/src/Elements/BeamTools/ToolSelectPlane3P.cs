@@ -4,6 +4,7 @@ using Brivelin.AECPlus;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Tools;
 using Brivelin.CyCore;
+using Application = Brivelin.CyCore.Application;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Cursors;
 using Cursor = Brivelin.CyCore.Cursors.Cursor;

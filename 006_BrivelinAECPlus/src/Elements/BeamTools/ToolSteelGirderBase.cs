@@ -4,6 +4,7 @@ using System.Windows.Forms;
 using System.Drawing;
 
 using Brivelin.CyCore;
+using Application = Brivelin.CyCore.Application;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Cursors;
 using Cursor = Brivelin.CyCore.Cursors.Cursor;
