@@ -1,4 +1,4 @@
-// stand-in: the hidden-string table; decodes nothing.
+// stand-in: the hidden-string table (the part's table A.SL under the name its roof timber files use); decodes nothing.
 namespace Brivelin.AECPlus
 {
     /// <summary>
@@ -8,7 +8,7 @@ namespace Brivelin.AECPlus
     {
         internal static string Get(int offset)
         {
-            return "#" + offset;
+            return A.SL.L(offset);
         }
     }
 }

@@ -5,7 +5,8 @@ namespace Brivelin.AECPlus.Elements.Beams;
 public enum eBeamCutType
 {
     CutBeam,
-    CutAlongBeam
+    CutAlongBeam,
+    CutTrimCut = CutBeam
 }
 
 /// <summary>
@@ -63,7 +64,8 @@ public enum eCustomTask
 public enum eDivideType
 {
     between_variable,
-    between_invariable
+    between_invariable,
+    flex = between_variable
 }
 
 /// <summary>

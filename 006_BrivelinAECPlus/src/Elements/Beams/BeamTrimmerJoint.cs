@@ -19,6 +19,8 @@ namespace Brivelin.AECPlus.Elements.Beams
 	public class BeamTrimmerJoint : BaseNcBeam
 	{
 		private static BaseNcBeamProperties trimmerDefaultBeamProps = null;
+		// The NC attribute holding the index of the tie piece a trimmer belongs to (set and read here only).
+		private const string TIE_PIECE_KEY = "TIE_PIECE_KEY";
 
 		/// <summary>
 		/// Constructor 

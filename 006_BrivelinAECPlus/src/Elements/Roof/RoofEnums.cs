@@ -34,5 +34,6 @@ public enum eReplacementTypes
 {
     RoofWindow,
     Rafter,
-    TiePiece
+    TiePiece,
+    None
 }

@@ -203,7 +203,8 @@ namespace Brivelin.CyAEC.Elements.Roof
     WingEyebrow,
     WingTrapezoidal ,
     WingTriangle,
-    Shed
+    Shed,
+    NotUsed
   } 
   #endregion
 
