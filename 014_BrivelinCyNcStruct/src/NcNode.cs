@@ -111,6 +111,15 @@ namespace Brivelin.CyNcStruct
         }
 
         /// <summary>
+        /// Deep copy of the node in a tree of its own (a beam's or joint's node taken over by a
+        /// copy of its properties).
+        /// </summary>
+        public NcBaseObj Clone()
+        {
+            return Clone(new NcTree());
+        }
+
+        /// <summary>
         /// Hängt eine Kopie von bough (mit allen Kindern) als Kind an diesen Knoten.
         /// </summary>
         /// <returns>Die eingefügte Kopie, oder null.</returns>

@@ -27,6 +27,12 @@ namespace Brivelin.AECPlus.Elements.Beams
     public abstract partial class BeamAngleValleyProperties : AECNcNodeElementProperties,
             ICyDialogPageProvider, ICyDialogDefaultsProvider
     {
+        // Names of the defaults options and NC attributes of the valley options (each its own name).
+        private const string GroundMoveOption = "GroundMoveOption";
+        private const string DeepMoveOption = "DeepMoveOption";
+        private const string BotGrooveOption = "BotGrooveOption";
+        private const string MinThicknessOption = "MinThicknessOption";
+
         #region constructors
 
         // Constructor
