@@ -33,6 +33,15 @@ namespace Brivelin.CyNcStruct
         /// <summary>Stehend: die Achse mittig auf der Unterseite.</summary>
         WZPosUpBinde = XL,
         /// <summary>Die Achse liegt in der Mitte des Querschnitts.</summary>
-        At_offset_global_axisYZ = eCenter
+        At_offset_global_axisYZ = eCenter,
+        // Lagen, die 006 unter diesen Namen setzt; ohne eigenen Versatz (wie die Mitte).
+        z0 = 10,
+        YMajor = 11,
+        ySide = 12,
+        HORIZONTAL = 13,
+        axpU = 14,
+        aPostureZtoZ = 15,
+        ePosture_XY = 16,
+        ePosture_XZ = 17
     }
 }
