@@ -365,6 +365,18 @@ namespace Brivelin.CyNcStruct
             return beam.BeamIsPointOnBegin(new Vector3(m[9], m[10], m[11])) == (end == 0);
         }
 
+        /// <returns>Die Kindknoten vom Typ typ.</returns>
+        public NcBaseObjCollection FindNodes(int typ)
+        {
+            NcBaseObjCollection found = new NcBaseObjCollection();
+            foreach (NcBaseObj client in this.mClients)
+            {
+                NcNode node = client as NcNode;
+                if (node != null && node.Typ == typ) found.Add(node);
+            }
+            return found;
+        }
+
         /// <returns>true, wenn point näher am Anfang als am Ende des Balkens liegt.</returns>
         public bool BeamIsPointOnBegin(Vector3 point)
         {
