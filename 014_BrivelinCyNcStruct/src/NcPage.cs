@@ -108,7 +108,7 @@ namespace Brivelin.CyNcStruct
         }
 
         /// <returns>Die Ebene parallel zur Seite im Abstand z (Normale: z der Seite).</returns>
-        public PlanePN GetPlaneXY(double z)
+        public PlanePN GetPlaneXY(double z = 0.0)
         {
             return new PlanePN(matrix.MultPoint(0.0, 0.0, z), matrix.MultNormal(new Vector3(0, 0, 1)));
         }
