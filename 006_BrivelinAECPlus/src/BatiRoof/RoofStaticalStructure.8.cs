@@ -31,7 +31,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 Brivelin.CyCore.Collections.BaseObjectCollList elements = this.hz.FindChildren(typeof(Brivelin.AECPlus.Elements.Beams.BeamAngleValley), true);
                 if (progress != null)
                 {
-                    progress.OverallText = ResourceHelper.GetString(Brivelin.BaseTypes.BatiRoof.Resources.SL.L(196807));
+                    progress.OverallText = ResourceHelper.GetString(A.SL.L(196807));
                     // Each element passes through three loops (node, trimmer join, solid), so the
                     // bar counts three steps per ray. For example, 4 hip rays and 2 valley rays
                     // give 3 * (4 + 2) = 18. The bar is sized by rays, not by the parts actually
@@ -297,7 +297,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                                             // properties, the same slot as hips and valleys.
                                                             board.CopyMaterialFrom((Brivelin.CyAEC.Materials.AECMaterial)this.hz.RoofProps.Materials[7]);
                                                         }
-                                                        props.Bough.Name = ResourceHelper.GetString(Brivelin.BaseTypes.BatiRoof.Resources.SL.L(198148));
+                                                        props.Bough.Name = ResourceHelper.GetString(A.SL.L(198148));
 
                                                         Brivelin.CyNcStruct.NcNode node = board.GetNcNode(edge);
                                                         if (node != null)
@@ -370,11 +370,11 @@ namespace Brivelin.AECPlus.BatiRoof
 
                                             if (prop.IsValley == false)
                                             {
-                                                prop.Bough.Name = ResourceHelper.GetString(Brivelin.BaseTypes.BatiRoof.Resources.SL.L(191606));
+                                                prop.Bough.Name = ResourceHelper.GetString(A.SL.L(191606));
                                             }
                                             else
                                             {
-                                                prop.Bough.Name = ResourceHelper.GetString(Brivelin.BaseTypes.BatiRoof.Resources.SL.L(198208));
+                                                prop.Bough.Name = ResourceHelper.GetString(A.SL.L(198208));
                                             }
                                             Brivelin.AECPlus.Elements.Beams.BeamAngleValley beam = new Brivelin.AECPlus.Elements.Beams.BeamAngleValley(this.hz.Document, prop);
 
@@ -594,15 +594,15 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     if (pBeam.HasReferenceToReplacement(pElement as Brivelin.CyAEC.Elements.IAECElement))
                     {
-                        Brivelin.CyNcStruct.NcAttribute ncBoardPptRef = pBeam.Bough.Attributes.Find(Brivelin.BaseTypes.BatiRoof.Resources.SL.L(216970));
-                        Brivelin.CyNcStruct.NcAttribute ncLevelAttrRef = pBoardNodeLevel.Attributes.Find(Brivelin.BaseTypes.BatiRoof.Resources.SL.L(216970));
+                        Brivelin.CyNcStruct.NcAttribute ncBoardPptRef = pBeam.Bough.Attributes.Find(A.SL.L(216970));
+                        Brivelin.CyNcStruct.NcAttribute ncLevelAttrRef = pBoardNodeLevel.Attributes.Find(A.SL.L(216970));
                         if (ncBoardPptRef != null && ncLevelAttrRef != null)
                         {
                             // The attribute values are compared with ==.
                             if (ncBoardPptRef.mVal == ncLevelAttrRef.mVal)
                             {
-                                pBoardNodeLevel.SetParaDouble(Brivelin.BaseTypes.BatiRoof.Resources.SL.L(199125), pBeam.BeamProperties.Width);
-                                pBoardNodeLevel.SetParaDouble(Brivelin.BaseTypes.BatiRoof.Resources.SL.L(199130), pBeam.BeamProperties.Height);
+                                pBoardNodeLevel.SetParaDouble(A.SL.L(199125), pBeam.BeamProperties.Width);
+                                pBoardNodeLevel.SetParaDouble(A.SL.L(199130), pBeam.BeamProperties.Height);
                                 return;
                             }
                         }

@@ -258,7 +258,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
             if (firstBeem != null)
             {
                 firstBeem.multiTool3D = this;
-                if (firstBeem.ShowDialog(CyCore.Application.MDIParent) == DialogResult.OK)
+                if (firstBeem.ShowDialog(CyCore.Application.MDIParent as System.Windows.Forms.IWin32Window) == DialogResult.OK)
                 {
                     // The dialog can move the target point, so the axis and matrix are built again
                     // after OK. The first beam only backs the dialog and is never inserted.
@@ -343,7 +343,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                 if (currentBeam != null)
                 {
                     currentBeam.multiTool3D = this;
-                    if (currentBeam.ShowDialog(CyCore.Application.MDIParent) == DialogResult.OK)
+                    if (currentBeam.ShowDialog(CyCore.Application.MDIParent as System.Windows.Forms.IWin32Window) == DialogResult.OK)
                     {
                         P2 = TargetPoint;
                         axis = new Line3(P1, P2);

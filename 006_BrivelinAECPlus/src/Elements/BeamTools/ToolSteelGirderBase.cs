@@ -145,7 +145,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                 if ( bsg != null )
                 {
                     bsg.multiTool3D = this;
-                    if ( bsg.ShowDialog( Application.MDIParent ) == DialogResult.OK )
+                    if ( bsg.ShowDialog( Application.MDIParent as System.Windows.Forms.IWin32Window) == DialogResult.OK )
                     {
                         // The matrix and girder are rebuilt after the dialog, so the inserted
                         // element gets its own instance instead of the preview one.

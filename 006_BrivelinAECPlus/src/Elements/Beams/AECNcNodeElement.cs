@@ -493,7 +493,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 								topLineType = new LineProperties(0.25f, Color.RoyalBlue);
 							else
 								topLineType = new LineProperties();
-							foreach (ISolid solid in solids)
+							foreach (Brivelin.CySolid.Solid solid in solids)
 							{
 								foreach (Poly3Ex poly in solid.FacesPolys())
 									if (poly.Contours.Count >= 1)
@@ -709,7 +709,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 				{
 					foreach (SolidObj so in mExternResultObjs)
 					{
-						ISolid solid = so.mCySolid;
+						Brivelin.CySolid.Solid solid = so.mCySolid;
 						solids.Add(solid);
 					}
 					return;
@@ -735,7 +735,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 				{
 					foreach (SolidObj so in result)
 					{
-						ISolid solid = so.mCySolid;
+						Brivelin.CySolid.Solid solid = so.mCySolid;
 						// The inverted solid matrix is stored so textures follow the beam's local
 						// axes rather than world axes.
 						solid.TextureMatrixInverted = Matrix34.Invert(so.mMatrix);
@@ -753,13 +753,13 @@ namespace Brivelin.AECPlus.Elements.Beams
 					// 0.008.
 					double connectionPivotRadius = Brivelin.CyMath.Util.Min(CrossSectionWidth, CrossSectionHeight);
 					double minDia = Brivelin.CyMath.Util.Min(0.01, connectionPivotRadius / 3.0);
-					ISolid cylinder = new Solid();
+					Brivelin.CySolid.Solid cylinder = new Solid();
 					// The cylinder is 0.02 longer than the box and shifted back by 0.01, so it
 					// sticks out 0.01 at both ends before being rotated onto the box x axis and
 					// placed with the box matrix.
 					cylinder.Cylinder(minDia, boxParam.x + 0.02);
 					cylinder.Translate(0, 0, -0.01);
-					cylinder.Rotate(0, -Geometry.Rad90, 0);
+					cylinder.Rotate(0, -Math.PI / 2.0, 0);
 					cylinder.Transform(new Matrix4(matrix));
 					solids.Add(cylinder);
 				}

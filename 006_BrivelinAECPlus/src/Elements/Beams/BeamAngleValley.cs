@@ -699,7 +699,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                     var check = beam.ComputePlacingParameter(edge0);
                     {
 
-                        if (DialogResult.OK == beam.ShowDialog(Brivelin.CyCore.Application.MDIParent))
+                        if (DialogResult.OK == beam.ShowDialog(Brivelin.CyCore.Application.MDIParent as System.Windows.Forms.IWin32Window))
                         {
                             TreeUndoEntry entry = new TreeUndoEntry(doc, UndoManager.UndoType.Deleted, undo);
                             entry.AddUndoElement(root);

@@ -596,7 +596,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
                 if (newBaseRoofTileSeperate != null)
                 {
-                    if (newBaseRoofTileSeperate.ShowDialog(CyCore.Application.MDIParent) == DialogResult.OK)
+                    if (newBaseRoofTileSeperate.ShowDialog(CyCore.Application.MDIParent as System.Windows.Forms.IWin32Window) == DialogResult.OK)
                     {
                         InsertIntoCrease(theTool, surface, newBaseRoofTileSeperate.TileProperties);
                     }
@@ -661,7 +661,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 {
 
 
-                    if (newBaseRoofTileSeperate.ShowDialog(CyCore.Application.MDIParent) == DialogResult.OK)
+                    if (newBaseRoofTileSeperate.ShowDialog(CyCore.Application.MDIParent as System.Windows.Forms.IWin32Window) == DialogResult.OK)
                     {
 
                         // Views are paused while all surfaces are updated. The finally block turns
