@@ -412,7 +412,7 @@ namespace Brivelin.AECPlus.BatiRoof
 					}
 				}
 				AxisClipping.L(ref vector3List);
-				IVector3Enumerator enumerator1 = vector3List.GetEnumerator();
+				System.Collections.Generic.IEnumerator<Vector3> enumerator1 = vector3List.GetEnumerator();
 				try
 				{
 					while (enumerator1.MoveNext())

@@ -335,7 +335,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 										{
 											Poly3 current = enumerator3.Current;
 											Poly3 poly = new Poly3();
-											IVector3Enumerator enumerator4 = current.Points.GetEnumerator();
+											System.Collections.Generic.IEnumerator<Vector3> enumerator4 = current.Points.GetEnumerator();
 											try
 											{
 												while (enumerator4.MoveNext())
@@ -487,7 +487,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 								{
 									Poly3 current = enumerator2.Current;
 									Poly3 poly = new Poly3();
-									IVector3Enumerator enumerator3 = current.Points.GetEnumerator();
+									System.Collections.Generic.IEnumerator<Vector3> enumerator3 = current.Points.GetEnumerator();
 									try
 									{
 										while (enumerator3.MoveNext())
@@ -543,7 +543,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 								{
 									Poly3 current2 = enumerator5.Current;
 									Poly3 poly2 = new Poly3();
-									IVector3Enumerator enumerator6 = current2.Points.GetEnumerator();
+									System.Collections.Generic.IEnumerator<Vector3> enumerator6 = current2.Points.GetEnumerator();
 									try
 									{
 										while (enumerator6.MoveNext())

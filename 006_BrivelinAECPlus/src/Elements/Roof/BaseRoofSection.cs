@@ -296,7 +296,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 			} 
 			catch 
 			{
-				Logging.Log ( null, Brivelin.AECPlus.A.SL.L(210695), LoggingType.Debug );
+				Logging.Log ( null, A.SL.L(210695), LoggingType.Debug );
 			}
 		}
 		public override void Insert2DRep (ViewMan2D viewMan)
@@ -605,7 +605,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                             if(result==null)
                             {
                                 throw new Exception(
-                                    Brivelin.AECPlus.A.SL.L(210784)
+                                    A.SL.L(210784)
                                     );
                             }
                         }

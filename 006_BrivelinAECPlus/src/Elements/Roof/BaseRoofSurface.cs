@@ -696,19 +696,19 @@ V2DObjectBehaviorFlags.ObjIsCuttable | V2DObjectBehaviorFlags.ObjIsProjectable);
 					// solid is a face-only shell seen from both sides.
 					if (surface.Rungs == null)
 					{
-						BaseRoofElement.AddFacePoly(faces, surface);// surface
+						AECRoofElement.AddFacePoly(faces, surface);// surface
 						Poly3 R = new Poly3(surface);
 						R.Points.Reverse();
-						BaseRoofElement.AddFacePoly(faces, R);      // surface
+						AECRoofElement.AddFacePoly(faces, R);      // surface
 					}
 					else
 					{
 						foreach (GarmeZo.GarmeZoSurface s in surface.Rungs)
 						{
-							BaseRoofElement.AddFacePoly(faces, s);
+							AECRoofElement.AddFacePoly(faces, s);
 							Poly3 R = new Poly3(s);
 							R.Points.Reverse();
-							BaseRoofElement.AddFacePoly(faces, R);      // surface
+							AECRoofElement.AddFacePoly(faces, R);      // surface
 						}
 					}
 					{
@@ -845,7 +845,7 @@ V2DObjectBehaviorFlags.ObjIsCuttable | V2DObjectBehaviorFlags.ObjIsProjectable);
 			// leaves other holes in place.
 			foreach (GarmeZo.GarmeZoSurface p in this.RoofSurface.Holes)
 			{
-				if (p.Tag is ChimneyHoleTag)
+				if (p.Tag is A.KL)
 				{
 					ret.Add(p);
 				}
@@ -917,7 +917,7 @@ V2DObjectBehaviorFlags.ObjIsCuttable | V2DObjectBehaviorFlags.ObjIsProjectable);
 					HOLE.Points.Add(Vector3.PiercingVertialWidthPlane(v, P_W, normal));
 				}
 				GarmeZo.GarmeZoSurface hole = new GarmeZo.GarmeZoSurface();
-				hole.Tag = new ChimneyHoleTag(chimny, this.ParentCreaseElement);
+				hole.Tag = new A.KL(chimny, this.ParentCreaseElement);
 				RoofCrease.ReplacementHoleAddEdges(HOLE, hole);
 				return hole;
 			}

@@ -327,7 +327,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             {
                 if (viewMan is ViewManTopView)
                 {
-                    using (ILine3Enumerator L_enum = lines.GetEnumerator())
+                    using (System.Collections.Generic.IEnumerator<Line3> L_enum = lines.GetEnumerator())
                     {
                         while (L_enum.MoveNext())
                         {
@@ -363,7 +363,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
 
 
-                using (ILine3Enumerator L_enum = lines.GetEnumerator())
+                using (System.Collections.Generic.IEnumerator<Line3> L_enum = lines.GetEnumerator())
                 {
                     while (L_enum.MoveNext())
                     {
