@@ -28,6 +28,16 @@ namespace Brivelin.CyNcStruct
         }
 
         /// <summary>
+        /// Logischer Knoten unter diesem Knoten, um matrix (zu diesem Knoten) gesetzt.
+        /// </summary>
+        public NcNode AddClient(Matrix34 matrix)
+        {
+            NcNode node = CreateLogicalNode("");
+            node.Movements.Add(new NcMovementMatrix(matrix));
+            return node;
+        }
+
+        /// <summary>
         /// Balken längs der Achse axis (Org bis End) unter diesem Knoten.
         /// </summary>
         public NcNode CreateBeamNode(bool withBeams, string name, RayXYZ axis, eAxisPosture posture, double width, double height, int matID)
