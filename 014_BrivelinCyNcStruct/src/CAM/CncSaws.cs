@@ -130,6 +130,13 @@ namespace Brivelin.CyNcStruct.CAM
             return sol;
         }
 
+        /// <summary>Grundlage der Sägeschnitte (006's Nutschnitt): der Ort locPt.</summary>
+        public class ParaBaseSaw : CncBasePara
+        {
+            /// <summary>Seite des Schnitts: 1 am Anfang des Balkens, sonst am Ende.</summary>
+            public int RL;
+        }
+
         /// <summary>
         /// Konvexes Profil am Balkenkopf (Pfettenkopf): gerundet durch einen Zylinder vom Radius
         /// dRadius quer zum Balken, der die Stirn in halber Profilhöhe berührt; weggesägt wird,
