@@ -100,7 +100,14 @@ namespace Brivelin.CyCore
       MarkerV = Undefined,
       All = Undefined,
       ID = Undefined,
-      RelAll = Undefined
+      RelAll = Undefined,
+      // modifications of another version that 006's beams name; the core has none of them
+      Entry = Undefined,
+      Screwing = Undefined,
+      UniformOutset = Undefined,
+      VariableOutset = Undefined,
+      eNotificationFired = Undefined,
+      RemoveMutator = Undefined
    }
  
 }

@@ -73,7 +73,12 @@ namespace Brivelin.CyMath {
 			NegPositive,
 			/// <summary>Not a winding of any polygon: setting it reverses the points.</summary>
 			UsingWindingRule,
-			Undefined = None
+			Undefined = None,
+			CW = Clockwise,
+			ClockWise = Clockwise,
+			CCW = CounterClockwise,
+			CountClockWise = CounterClockwise,
+			POSITIVE = Positive
 		}
 
 		/// <summary>

@@ -81,7 +81,21 @@ namespace Brivelin.CyCore.V2D
 		Transformable = Editable,
 		Updatable = Editable,
 		UseTextureAsFill = UseFill,
-		VisibleMask = Visible
+		VisibleMask = Visible,
+		// behaviours of another version that 006's roof elements set; the core knows none of them
+		ClearArea = None,
+		HatchClickable = None,
+		NON_RECONFIGURABLE = None,
+		ObjIsCuttable = None,
+		ObjIsProjectable = None,
+		ObjIsShadowable = None,
+		RENDERED_ON_PRINT = None,
+		RenderToFront = None,
+		UnsuitableForBroken = None,
+		UnsuitableForDistanceCalculation = None,
+		UnsuitableForMirenboy = None,
+		WorldSystem = None,
+		beNotMovableInHistoryContext = None
 	}
 
 }
