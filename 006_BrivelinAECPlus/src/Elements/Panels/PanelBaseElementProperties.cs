@@ -20,6 +20,9 @@ namespace Brivelin.AECPlus.Elements.Panels
     [Serializable]
     public class PanelBaseElementProperties : AECNcNodeElementProperties, ICyDialogPageProvider, ICyDialogDefaultsProvider
     {
+        // The NC attributes of the panel's top and bottom info (set and read here only).
+        private const string PANEL_INFO_TOP_ATTRIBUTE = "PANEL_INFO_TOP_ATTRIBUTE";
+        private const string PANEL_INFO_BTM_ATTRIBUTE = "PANEL_INFO_BTM_ATTRIBUTE";
         private string crossSectionType = "";
 
         /// <summary>
