@@ -96,7 +96,7 @@ namespace Brivelin.CyDocMan
                 {
                     BBuilding building = activeNode.Tag as BBuilding;
                     BEnvironment parentEnv = building.Parent as BEnvironment;
-                    OnChangedViews_BBuilding(parentEnv);
+                    OnChangedViews_BBuilding(building);
                 }
                 if (activeNode.Tag is BStory)
                 {

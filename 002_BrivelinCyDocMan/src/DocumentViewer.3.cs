@@ -733,7 +733,7 @@ namespace Brivelin.CyDocMan
                     // with level 0, height 3 and a terrain top of 2.5, the top is 3, which is at
                     // least 2.5, so the terrain is rebuilt. With level 3 nothing happens.
                     double top = story.Level + story.Height;
-                    Terrain terrain = environment.Terrain;
+                    BTerrain terrain = environment.Terrain;
                     if ( terrain.TerrainObject != null )
                     {
                         if ( story.Level < terrain.TopLevel )

@@ -279,7 +279,7 @@ namespace Brivelin.CyDocMan
 						if (StoryL != null)
 						{
 							// Remove and insert foil immediately to have story layer indeces switched.
-							StoryL.RemoveFoil(FoilL, true);
+							StoryL.RemoveFoil(FoilL, true, Document.UndoMode.None);
 							StoryL.AddFoil(FoilNewL);
 						}
 						foreach (IView ViewL in SenderL.Views)

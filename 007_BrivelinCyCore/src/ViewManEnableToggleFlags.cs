@@ -38,7 +38,10 @@ namespace Brivelin.CyCore
       Rebuild = UpdateBaseObjectViews,
       RenderUpdate = Visualize,
       RepresentationsOnly = PlanOnly,
-      Visualization = Visualize
+      Visualization = Visualize,
+      // names of another version 002 uses
+      SelectSet = Selection,
+      Handle = 0x80000
    }
 
 }

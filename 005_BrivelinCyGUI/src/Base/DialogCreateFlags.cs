@@ -35,6 +35,9 @@ namespace Brivelin.CyGUI.Base
         FinishOnOK = 0x400000,
         // names of another version the 013 files use, on free bits
         OkCancel = 0x800000,
-        ShowFlyCat = 0x1000000
+        ShowFlyCat = 0x1000000,
+        // names of another version 002 uses
+        OK = OkCancel,
+        Cancel = OkCancel
     };
 }

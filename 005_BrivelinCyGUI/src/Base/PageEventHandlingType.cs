@@ -69,6 +69,9 @@ namespace Brivelin.CyGUI.Base
         OnApply = OnButtonApply,
         PROCESS_ALL = AllPages,
         PROCESS_NONE = None,
-        PROCESS_ONLY_CURRENT_PAGE = SelectedPageDataObject
+        PROCESS_ONLY_CURRENT_PAGE = SelectedPageDataObject,
+        // names of another version 002 uses
+        OnOk = OnButtonApply,
+        OnCancel = Discard
 	}
 }

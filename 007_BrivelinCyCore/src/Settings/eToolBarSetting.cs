@@ -15,5 +15,7 @@ namespace Brivelin.CyCore.Settings
 		// Named by the main program's toolbar settings (008).
 		Disable				= 0x0004,
 		FUNCTION_NOT_AVAILABLE	= 0x0008,
+		// Named by 002's DocumentViewer.
+		ToolBarOption1		= 0x0010,
 	}
 }
