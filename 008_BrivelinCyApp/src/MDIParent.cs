@@ -289,7 +289,7 @@ namespace Brivelin.CyApp
 				}
 
 				// "see http://msdn.microsoft.com/en-us/library/system.threading.thread.trysetapartmentstate.aspx"
-				bool fromWithinVS = Thread.CurrentThread.TrySetApartmentState(ApartmentState.STA);
+				bool fromWithinVS = Thread.CurrentThread.GetApartmentState() == ApartmentState.STA || Thread.CurrentThread.TrySetApartmentState(ApartmentState.STA); // Mono throws on a started thread even for its own state
 
 				// application exceptions
 				Application.ThreadException += new ThreadExceptionEventHandler(OnTrappedApplicationThreadException);
