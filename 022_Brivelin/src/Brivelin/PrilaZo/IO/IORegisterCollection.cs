@@ -171,6 +171,9 @@ namespace Brivelin.PrilaZo.IO
 					}
 				}
 
+				// The types after Unknown (0x62) are added in order but don't sit at their value.
+				foreach (IORegister register in this.List)
+					if (register.FileType == fileType) return register;
 				return null;
 			}
 		}
