@@ -259,7 +259,7 @@ namespace Brivelin.CyApp
                     .GetSubPath(Brivelin.PrilaZo.GlobalConfig.CatalogPath);
 
             this.cw.TexturesDirectory =
-                IO.IOManager.IORegistry[IO.CyFileType.Texture].DefaultPaths.GetDefaultPathListItem()
+                IO.IOManager.IORegistry[IO.CyFileType.Image].DefaultPaths.GetDefaultPathListItem()
                     .GetSubPath(Brivelin.PrilaZo.GlobalConfig.CatalogPath);
 
             this.cw.MaterialsDirectory =
