@@ -315,7 +315,7 @@ namespace Brivelin.CyApp
 			this.cf = new PopupMenuTool(cTOOLNAME_FOIL_MENU);
 			this.cf.SharedProps.Caption = ResourceHelper.GetString(cTOOLNAME_FOIL_MENU);
 			this.MainToolbarsManager.Tools.Add(this.cf);
-			Add(this.ca, this.ce, this.cf);
+			Add(this.bx, this.ce, this.cf);	// ca holds only the category tools (their keys are Guids, UpdateUI selects its first)
 
 			this.MainToolbarsManager.ToolClick += new Infragistics.Win.UltraWinToolbars.ToolClickEventHandler(this.OnToolbarToolClick);
 			this.MainToolbarsManager.BeforeToolbarListDropdown += new BeforeToolbarListDropdownEventHandler(this.OnBeforeToolbarListDropdown);
