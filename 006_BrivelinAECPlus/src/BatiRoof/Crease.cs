@@ -309,15 +309,6 @@ namespace Brivelin.AECPlus.BatiRoof
 		}
 
 		/// <summary>
-		/// The crease plane's frame, as the roof engine's crease computes it (local z the plane
-		/// normal).
-		/// </summary>
-		public Matrix34 GetMatrix()
-		{
-			return CreaseReference.ComputeMatrix();
-		}
-
-		/// <summary>
 		/// Intersects the line p1-p2 with the crease plane: the plane through the matrix origin,
 		/// with the matrix-transformed local Z as its normal. Null is returned on failure.
 		/// </summary>
