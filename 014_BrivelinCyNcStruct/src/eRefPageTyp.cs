@@ -30,6 +30,9 @@ namespace Brivelin.CyNcStruct
         RP_GEO = 16,
         Face = 17,
         Plan_XZ = 18,
-        eFirstPlane = 19
+        eFirstPlane = 19,
+        // Namen einer anderen Version (006, Dachtragwerk)
+        ePageVert = 20,
+        XZ = 21
     }
 }

@@ -280,9 +280,9 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     // The results of L are not checked. A section that fails still lets the others
                     // be collected.
-                    bool flag = this.L(baseRoofSection, ref rayXYZArray);
+                    bool flag = this.CollectPurlinAxes(baseRoofSection, ref rayXYZArray);
                 }
-                bool flag2 = this.L(rayXYZArray);
+                bool flag2 = this.TrimAtIntersections(rayXYZArray);
                 foreach (BaseRoofCrease baseRoofCrease in this.hz.FindChildren(typeof(BaseRoofCrease), true))
                 {
                     baseRoofCrease.YL();
@@ -593,7 +593,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             Vector3 vector3List3 = new Vector3(vector3List[vector3List.Count - 1]);
                             Matrix34 matrix = Matrix34.FromTwoPoints(vector3List2, vector3List3);
                             double length = vector3List2.GetDistanceTo(vector3List3);
-                            NcNode ncNode = new NcTree().Root.CreateBeamNode(true, ResourceHelper.GetString(SL.L(195641)), matrix, length, vector3List, crossSectionWidth, crossSectionHeight, 0);
+                            NcNode ncNode = new NcTree().Root.CreateBeamNode(true, ResourceHelper.GetString(SL.L(195641)), matrix, length, vector3List, Poly2.CreateShapeRectangular(-0.5 * crossSectionWidth, -crossSectionHeight, 0.5 * crossSectionWidth, 0.0), 0);
                             if (ncNode != null)
                             {
                                 GarmeZoEdge garmeZoEdge = null;

@@ -123,7 +123,7 @@ namespace Brivelin.AECPlus.BatiRoof
                         // gives 40°.
                         paraBarefacedVert.dBevel = num;
                         paraBarefacedVert.dOppPitch = num2;
-                        paraBarefacedVert.dBackCut = crease.RafterRidgeCutProjection;
+                        paraBarefacedVert.dBackCut = crease.ParentSection.RafterRidgeCutProjection;
                         paraBarefacedVert.dDrillDia = 0.0;
                         paraBarefacedVert.iLocation = paraBaseSaw.RL;
                         paraBarefacedVert.refPage = eRefPageTyp.eTop;
@@ -143,7 +143,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 }
                 // The fallback cut runs with ang = 0 as translation and no extra level shift,
                 // because T2_plane already carries levelZ.
-                this.L(edge, remainingNodes, T2_plane, null, ang, 0.0);
+                this.PlaceEdgeSaws(edge, remainingNodes, T2_plane, null, ang, 0.0);
             }
             catch (Exception e)
             {
@@ -176,7 +176,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             Vector3 T1_SideVector = null;
                             Vector3 T2_edgeRay = null;
                             double T_G = 0.0;
-                            if (crease.GetRafterHeadPlaneDirs(ref T_planeVector, ref T1_SideVector, ref T2_edgeRay))
+                            if (crease.GetRafterHeadPlaneDirs(out T_planeVector, out T1_SideVector, out T2_edgeRay))
                             {
                                 double num = 0.0;
                                 // Both branches leave num at 0, so the head plane always passes
@@ -280,7 +280,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 }
                             }
                             PlanePN T_pn = new PlanePN(T_NeighbourSurface.Points[0].Clone() as Vector3, T_NeighbourSurface.GetPolygonPlane().Normal, null);
-                            L(edge, nodes, T_pn, null, T_translate, levelZ);
+                            PlaceEdgeSaws(edge, nodes, T_pn, null, T_translate, levelZ);
                             break;
                         }
                     case 2:
@@ -294,7 +294,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             if (crease.RafterRidgeType == eRafterRidgeType.Sloped)
                             {
                                 T_PlaneP1 = new PlanePN(new Vector3((Vector3)edge), Vector3.Normalize(new Vector3(-T_vectorV.y, T_vectorV.x, 0.0)));
-                                L(edge, nodes, T_PlaneP1, null, RafterRidgeYCut, levelZ);
+                                PlaceEdgeSaws(edge, nodes, T_PlaneP1, null, RafterRidgeYCut, levelZ);
                                 break;
                             }
                             if (crease.RafterRidgeType == eRafterRidgeType.eVertial)
@@ -307,7 +307,7 @@ namespace Brivelin.AECPlus.BatiRoof
                         {
                             Vector3 T_vectorV2 = new Vector3(edge.P2 - (Vector3)edge);
                             PlanePN T_PlaneP2 = new PlanePN(new Vector3((Vector3)edge), Vector3.Normalize(new Vector3(-T_vectorV2.y, T_vectorV2.x, 0.0)));
-                            L(edge, nodes, T_PlaneP2, null, 0.0, levelZ);
+                            PlaceEdgeSaws(edge, nodes, T_PlaneP2, null, 0.0, levelZ);
                             break;
                         }
                     case 6:
@@ -315,7 +315,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     case 8:
                     case 9:
                         {
-                            NcNode T_NcNode = RoofStaticalStructure.L(edge);
+                            NcNode T_NcNode = RoofStaticalStructure.GetNcNode(edge);
                             if (T_NcNode != null)
                             {
                                 Vector3 vVector = new Vector3(edge.P2 - (Vector3)edge);
@@ -353,14 +353,14 @@ namespace Brivelin.AECPlus.BatiRoof
                                     // adds levelZ itself. Subtracting the level here avoids adding
                                     // it twice.
                                     pn.Point.z -= this.hz.GetLevelZ();
-                                    this.L(edge, nodes, pn, null, 0.0, levelZ);
+                                    this.PlaceEdgeSaws(edge, nodes, pn, null, 0.0, levelZ);
                                 }
                             }
                             else
                             {
                                 Vector3 vector4 = new Vector3(edge.P2 - (Vector3)edge);
                                 PlanePN T_PlaneP3 = new PlanePN(new Vector3((Vector3)edge), Vector3.Normalize(new Vector3(-vector4.y, vector4.x, 0.0)));
-                                this.L(edge, nodes, T_PlaneP3, null, 0.0, levelZ);
+                                this.PlaceEdgeSaws(edge, nodes, T_PlaneP3, null, 0.0, levelZ);
                             }
                             break;
                         }
@@ -373,7 +373,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             if (T_vectorVV.Length > 1E-05)
                             {
                                 PlanePN T_pn2 = new PlanePN(new Vector3((Vector3)edge), T_vectorVV);
-                                L(edge, nodes, T_pn2, null, 0.0, levelZ);
+                                PlaceEdgeSaws(edge, nodes, T_pn2, null, 0.0, levelZ);
                             }
                             break;
                         }
@@ -381,7 +381,7 @@ namespace Brivelin.AECPlus.BatiRoof
                         {
                             Vector3 T_vectorVVV = new Vector3(edge.P2 - (Vector3)edge);
                             PlanePN T_PlaneP2 = new PlanePN(new Vector3((Vector3)edge), Vector3.Normalize(new Vector3(-T_vectorVVV.y, T_vectorVVV.x, 0.0)));
-                            L(edge, nodes, T_PlaneP2, null, 0.0, levelZ);
+                            PlaceEdgeSaws(edge, nodes, T_PlaneP2, null, 0.0, levelZ);
                             break;
                         }
                 }
@@ -516,9 +516,9 @@ namespace Brivelin.AECPlus.BatiRoof
                 // A ray is kept only if it matches none of the first list's rafters and no ray
                 // already collected. A rafter is also added only once even when it yields several
                 // rays.
-                if (L(rayXYZ, rayXYZArray2) == null)
+                if (FindCollinearRay(rayXYZ, rayXYZArray2) == null)
                 {
-                    if (L(rayXYZ, rayXYZArray4) == null)
+                    if (FindCollinearRay(rayXYZ, rayXYZArray4) == null)
                     {
                         bool flag = false;
                         RafterPlacement xL = rayXYZ.Tag as RafterPlacement;
@@ -543,7 +543,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 RafterPlacement xL3 = rayXYZ3.Tag as RafterPlacement;
                 int aHI = baseObjectCollList4.Add(xL3.Rafter);
             }
-            return L(baseRoofCrease, baseObjectCollList4, null, null, rayXYZArray);
+            return ComputeRoofRafter(baseRoofCrease, baseObjectCollList4, null, null, rayXYZArray);
         }
         #endregion
 
@@ -621,15 +621,15 @@ namespace Brivelin.AECPlus.BatiRoof
                             {
                                 if (xl.FirstFlag && xl.SecondFlag)
                                 {
-                                    xl.Rafter.Bough.Name = ic;
+                                    xl.Rafter.Bough.Name = resourceString2;
                                 }
                                 else if (xl.FirstFlag && !xl.SecondFlag)
                                 {
-                                    xl.Rafter.Bough.Name = ib;
+                                    xl.Rafter.Bough.Name = resourceString1;
                                 }
                                 else if (!xl.FirstFlag && xl.SecondFlag)
                                 {
-                                    xl.Rafter.Bough.Name = id;
+                                    xl.Rafter.Bough.Name = resourceString3;
                                 }
                                 ((BConstructionalElement)xl.Rafter).ConstructSolidGeometry();
                             }

@@ -47,7 +47,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             // A ray that matches an excluded ray within 0.005 is dropped. The
                             // survivors are moved into crease coordinates and get a fresh tag that
                             // keeps the source element and records the surface it was clipped by.
-                            if (this.L(ray, excludedRays, true, 0.005) == null)
+                            if (this.FindCollinearRay(ray, excludedRays, true, 0.005) == null)
                             {
                                 RayXYZ localRay = RayXYZ.TransCoordinates(ray, creaseMatrix);
                                 RafterPlacement sourceTag = ray.Tag as RafterPlacement;
@@ -95,11 +95,11 @@ namespace Brivelin.AECPlus.BatiRoof
                 // one. Both are expected to fill hh on the tags they can build.
                 if (crease.CreaseProperties.Data.CreaseReference.CurvePoints == null)
                 {
-                    this.L(crease, rays);
+                    this.CreateCreaseBeams(crease, rays);
                 }
                 else
                 {
-                    this.M(crease, rays);
+                    this.CreateStickedRidgeBeams(crease, rays);
                 }
                 RayXYZArray validRays = new RayXYZArray();
                 IEnumerator validEnumerator = rays.Rays.GetEnumerator();
@@ -165,7 +165,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
         }
 
-        internal RayXYZArray L(BaseRoofCrease crease, BaseObjectCollList elements, BaseObjectCollList excludedElements, BaseObjectCollList extraElements, RayXYZArray extraRays)
+        internal RayXYZArray ComputeRoofRafter(BaseRoofCrease crease, BaseObjectCollList elements, BaseObjectCollList excludedElements, BaseObjectCollList extraElements, RayXYZArray extraRays)
         {
             try
             {
@@ -174,8 +174,8 @@ namespace Brivelin.AECPlus.BatiRoof
                     return null;
                 }
 
-                RayXYZArray elementRays = this.M(crease, elements);
-                RayXYZArray excludedRays = this.M(crease, excludedElements);
+                RayXYZArray elementRays = this.GetRafterAxisRays(crease, elements);
+                RayXYZArray excludedRays = this.GetRafterAxisRays(crease, excludedElements);
                 RayXYZArray uniqueRays = new RayXYZArray();
 
                 IEnumerator rayEnumerator = elementRays.Rays.GetEnumerator();
@@ -184,9 +184,9 @@ namespace Brivelin.AECPlus.BatiRoof
                     RayXYZ ray = (RayXYZ)rayEnumerator.Current;
                     // A ray already in uniqueRays, or matching an excluded ray within 0.005, is
                     // skipped. This leaves one ray per position.
-                    if (this.L(ray, uniqueRays) == null)
+                    if (this.FindCollinearRay(ray, uniqueRays) == null)
                     {
-                        if (this.L(ray, excludedRays, true, 0.005) == null)
+                        if (this.FindCollinearRay(ray, excludedRays, true, 0.005) == null)
                         {
                             uniqueRays.Add(ray);
                         }
@@ -197,7 +197,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 // they rely on left-to-right order.
                 this.T(uniqueRays);
 
-                bool prepared = this.L(crease, uniqueRays, extraElements, extraRays);
+                bool prepared = this.TrimmerJointInsert(crease, uniqueRays, extraElements, extraRays);
 
                 // The edge assignment is always turned on here, and the result is lifted to the
                 // roof level before it is returned.
@@ -214,7 +214,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
         internal RayXYZArray P(BaseRoofCrease crease, BaseObjectCollList elements)
         {
-            return this.L(crease, elements, (BaseObjectCollList)null, (BaseObjectCollList)null, (RayXYZArray)null);
+            return this.ComputeRoofRafter(crease, elements, (BaseObjectCollList)null, (BaseObjectCollList)null, (RayXYZArray)null);
         }
 
         private BaseBeamArea L(RayXYZArray rays, BaseRoofCrease crease, GarmeZoSurface surface)
@@ -268,7 +268,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 }
 
                 RayXYZArray resultRays = new RayXYZArray();
-                RayXYZArray rafterRays = this.L(crease, rafterList, beamList, resultRays);
+                RayXYZArray rafterRays = this.CollectUnmatchedRafters(crease, rafterList, beamList, resultRays);
 
                 IEnumerator rafterEnumerator = rafterRays.Rays.GetEnumerator();
                 while (rafterEnumerator.MoveNext())
@@ -325,7 +325,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             // slopeFactor is the horizontal length of Dir over its full length. It
                             // is 1 for a flat direction and falls toward 0 as the ray steepens.
                             double slopeFactor = Util.Sqrt(ray.Dir.x * ray.Dir.x + ray.Dir.y * ray.Dir.y) / ray.Dir.Length;
-                            double expectedZ = RoofStaticalStructure.L(crease.CreaseProperties.Data.Rafter.Width, globalMatrix, ray) * slopeFactor;
+                            double expectedZ = RoofStaticalStructure.GetHeightOffset(crease.CreaseProperties.Data.Rafter.Width, globalMatrix, ray) * slopeFactor;
                             if (Util.Abs(start.z - expectedZ) > 0.001)
                             {
                                 continue;
@@ -349,7 +349,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     RayXYZ candidate = (RayXYZ)rayEnumerator.Current;
                     // Duplicates are removed after the move to local coordinates, so rays that
                     // coincide only in crease space collapse to one.
-                    if (this.L(candidate, uniqueRays) == null)
+                    if (this.FindCollinearRay(candidate, uniqueRays) == null)
                     {
                         uniqueRays.Add(candidate);
                     }

@@ -448,7 +448,7 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                if (this.IsTrimmerAutomatic(topJoint))
                {
-                  topNode = this.L(trimmerName, trimmerRoot, topAxis, trimmerSize, 10023);
+                  topNode = this.CreateBeamTrussNode(trimmerName, trimmerRoot, topAxis, trimmerSize, 10023);
                   if (topNode != null)
                   {
                      this.SetTrimmerAttributes(topNode, layerIndex, A.SL.L(216987));
@@ -463,7 +463,7 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                if (this.IsTrimmerAutomatic(bottomJoint))
                {
-                  bottomNode = this.L(trimmerName, trimmerRoot, bottomAxis, trimmerSize, 10023);
+                  bottomNode = this.CreateBeamTrussNode(trimmerName, trimmerRoot, bottomAxis, trimmerSize, 10023);
                   if (bottomNode != null)
                   {
                      this.SetTrimmerAttributes(bottomNode, layerIndex, A.SL.L(217008));
@@ -478,7 +478,7 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                if (this.IsTrimmerAutomatic(leftJoint))
                {
-                  leftNode = this.L(packedPieceName, trimmerRoot, leftAxis, packedPieceSize, 10022);
+                  leftNode = this.CreateBeamTrussNode(packedPieceName, trimmerRoot, leftAxis, packedPieceSize, 10022);
                   if (leftNode != null)
                   {
                      this.SetTrimmerAttributes(leftNode, layerIndex, A.SL.L(216994));
@@ -493,7 +493,7 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                if (this.IsTrimmerAutomatic(rightJoint))
                {
-                  rightNode = this.L(packedPieceName, trimmerRoot, rightAxis, packedPieceSize, 10022);
+                  rightNode = this.CreateBeamTrussNode(packedPieceName, trimmerRoot, rightAxis, packedPieceSize, 10022);
                   if (rightNode != null)
                   {
                      this.SetTrimmerAttributes(rightNode, layerIndex, A.SL.L(217001));

@@ -355,7 +355,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 {
                                     // Otherwise L builds the two planes from both board edges;
                                     // false marks the start end.
-                                    L(false, nc, vorg, vend, ref needboardedge, ref needboardedgenb, ref rayns, ref raynbs, ref ppn, ref pnp);
+                                    TiePiecesSortAxForJoint(false, nc, vorg, vend, ref needboardedge, ref needboardedgenb, ref rayns, ref raynbs, ref ppn, ref pnp);
                                     NcNode nts = CncSaws.CNC_PlaceSaw(nc, vorg, ppn, pnp ,0, true);
                                 }
                             }
@@ -421,7 +421,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     if ((zneed != null && zneednb != null))
                     {
                         // true marks the upper end for L, matching the vend passed to the saw.
-                        L(true, nc, vorg, vend, ref zneed, ref zneednb, ref zray2, ref zraynb2, ref ppnx, ref ppnz);
+                        TiePiecesSortAxForJoint(true, nc, vorg, vend, ref zneed, ref zneednb, ref zray2, ref zraynb2, ref ppnx, ref ppnz);
                         NcNode ntp = CncSaws.CNC_PlaceSaw(nc, vend, ppnx, ppnz, 0, true);
                     }
                     else if (zneed != null || zneednb != null)

@@ -23,7 +23,7 @@ namespace Brivelin.AECPlus.BatiRoof
             try
             {
                 Brivelin.CyNcStruct.Lib3D.RayXYZArray atypAngle, atypValley;
-                if (GetRayElements(out atypAngle, out atypValley) == false)
+                if (CollectEdgeRays(out atypAngle, out atypValley) == false)
                 {
                     return;
                 }
@@ -45,7 +45,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     // Beams are matched only against the hip rays from GetRayElements. A beam
                     // whose edge is no longer found is flagged as manual so its geometry stays as
                     // it is, and it is left out of every later pass.
-                    GarmeZo.GarmeZoEdge edge = this.GetReference(itemBeam.EdgeCoords, atypAngle, null);
+                    GarmeZo.GarmeZoEdge edge = this.FindNearestEdge(itemBeam.EdgeCoords, atypAngle, null);
                     if (edge != null)
                     {
                         // The edge is parked on the first point's Tag so the next loop can read it
@@ -101,7 +101,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     {
                         if (itemBeam.IsManuel(ComponentManuelFlags.geometrical) == false)
                         {
-                            this.HangeTrimmerJoinUp(edge, itemBeam);
+                            this.PlaceEdgeSaws(edge, itemBeam);
                         }
                     }
                     if (progress != null)
@@ -133,7 +133,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     // Valley boards are matched against the valley rays, not the hip rays, and
                     // follow the same three-pass scheme as the beams.
-                    GarmeZo.GarmeZoEdge edge = this.GetReference(itemBoard, itemBoard.EdgeCoords, atypValley);
+                    GarmeZo.GarmeZoEdge edge = this.FindValleyBoardEdge(itemBoard, itemBoard.EdgeCoords, atypValley);
                     if (edge != null)
                     {
                         itemBoard.EdgeCoords.p1.Tag = edge;
@@ -200,7 +200,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     {
                         if (itemBoard.IsManuel(ComponentManuelFlags.geometrical) == false)
                         {
-                            this.HangeTrimmerJoinUp(edge, itemBoard);
+                            this.PlaceEdgeSaws(edge, itemBoard);
                         }
                     }
                     if (progress != null)

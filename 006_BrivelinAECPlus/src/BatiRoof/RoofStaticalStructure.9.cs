@@ -144,7 +144,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 RayXYZ wLeftZRay, wRightZRay;
                 double width_left, width_right;
 
-                GetZLine(wWidth_Trimmer_Rafter_Top, p_replaceRayArray, wRoofWindowHoleBBox2XY.min.x, wRoofWindowHoleBBox2XY.max.x, out wLeftZRay, out wRightZRay, out width_left, out width_right);
+                FindNeighbourAxes(wWidth_Trimmer_Rafter_Top, p_replaceRayArray, wRoofWindowHoleBBox2XY.min.x, wRoofWindowHoleBBox2XY.max.x, out wLeftZRay, out wRightZRay, out width_left, out width_right);
 
                 //Abdecker links und rechts vom Ausschnitt
                 RayXYZ wLeftTrimmerRay = null;
@@ -166,7 +166,7 @@ namespace Brivelin.AECPlus.BatiRoof
                         wLeftTrimmerRay = new RayXYZ(false, new Vector3(wRoofWindowHoleBBox2XY.min.x - 0.5 * wWidth_Trimmer_Joist_Top, y , 0), new Vector3(0, height, 0), new TrimmerJointData(eTrimmerLocation.left, wHolePoly as GarmeZoSurface));
 
                         // A side trimmer that would cross another hole's edge is dropped.
-                        if (EdgeIntersectsTrimmer(wLeftTrimmerRay, holesXY))
+                        if (IsCollision(wLeftTrimmerRay, holesXY))
                         {
                             wLeftTrimmerRay = null;
                         }
@@ -176,7 +176,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     {
                         wRightTrimmerRay = new RayXYZ(false, new Vector3(wRoofWindowHoleBBox2XY.max.x + 0.5 * wWidth_Trimmer_Joist_Top, y, 0), new Vector3(0, height, 0), new TrimmerJointData(eTrimmerLocation.right, wHolePoly as GarmeZoSurface));
 
-                        if (EdgeIntersectsTrimmer(wRightTrimmerRay, holesXY))
+                        if (IsCollision(wRightTrimmerRay, holesXY))
                         {
                             wRightTrimmerRay = null;
                         }
@@ -184,10 +184,10 @@ namespace Brivelin.AECPlus.BatiRoof
                 }
 
                 //Ausschnitt Abdecker auf XML Abdecker abgleichen:
-                wTopTrimmerRay = AdaptTrimmerHeight2Asc(wTopTrimmerRay, BalkenXY);
-                wBtmTrimmerRay = AdaptTrimmerHeight2Asc(wBtmTrimmerRay, BalkenXY);
-                wLeftTrimmerRay = AdaptTrimmerHeight2Asc(wLeftTrimmerRay, BalkenXY);
-                wRightTrimmerRay = AdaptTrimmerHeight2Asc(wRightTrimmerRay, BalkenXY);
+                wTopTrimmerRay = IsCollisionFittingPoly2Line(wTopTrimmerRay, BalkenXY);
+                wBtmTrimmerRay = IsCollisionFittingPoly2Line(wBtmTrimmerRay, BalkenXY);
+                wLeftTrimmerRay = IsCollisionFittingPoly2Line(wLeftTrimmerRay, BalkenXY);
+                wRightTrimmerRay = IsCollisionFittingPoly2Line(wRightTrimmerRay, BalkenXY);
 
                 RayXYZArray wTrimmerRayArray = new RayXYZArray();
 
@@ -330,12 +330,12 @@ namespace Brivelin.AECPlus.BatiRoof
                 // ray. If manual mode has no existing joint, that side gets nothing.
                 if (wReplacement.GeometricManuelTop == false)
                 {
-                    if (BeamInserting(wtop))
+                    if (IsTrimmerAutomatic(wtop))
                     {
 
                         // Top and bottom use the trimmer size and type. Left and right use the
                         // packed piece size and type.
-                        wTopTrimmerJoint = CreateTrimmerJointBars(wTrimmerJointArt, wTrimmerNode, wTopTrimmerRay, wTrimmerSize, 10023);
+                        wTopTrimmerJoint = CreateBeamTrussNode(wTrimmerJointArt, wTrimmerNode, wTopTrimmerRay, wTrimmerSize, 10023);
                         if (wTopTrimmerJoint != null)
                         {
                             // The position attribute marks the new joint so the lookup above finds
@@ -348,15 +348,15 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     if (wtop != null)
                     {
-                        wTopTrimmerJoint = ModifyKEHLEBeamGeometric(wInvMat, wTopTrimmerRay, wtop.Bough);
+                        wTopTrimmerJoint = TransformManualTrimmer(wInvMat, wTopTrimmerRay, wtop.Bough);
                     }
                 }
 
                 if (wReplacement.GeometricManuelBtm == false)
                 {
-                    if (BeamInserting(wbtm))
+                    if (IsTrimmerAutomatic(wbtm))
                     {
-                        wBtmTrimmerJoint = CreateTrimmerJointBars(wTrimmerJointArt, wTrimmerNode, wBtmTrimmerRay, wTrimmerSize, 10023);
+                        wBtmTrimmerJoint = CreateBeamTrussNode(wTrimmerJointArt, wTrimmerNode, wBtmTrimmerRay, wTrimmerSize, 10023);
                         if (wBtmTrimmerJoint != null)
                         {
                             int index_start_dummy = (wBtmTrimmerJoint as NcBaseNode).Attributes.Add(new NcAttribute(StringTable.Get(216970), StringTable.Get(217008), false));
@@ -367,15 +367,15 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     if (wbtm != null)
                     {
-                        wBtmTrimmerJoint = ModifyKEHLEBeamGeometric(wInvMat, wBtmTrimmerRay, wbtm.Bough);
+                        wBtmTrimmerJoint = TransformManualTrimmer(wInvMat, wBtmTrimmerRay, wbtm.Bough);
                     }
                 }
 
                 if (wReplacement.GeometricManuelLft == false)
                 {
-                    if (BeamInserting(wleft))
+                    if (IsTrimmerAutomatic(wleft))
                     {
-                        wLeftTrimmerJoint = CreateTrimmerJointBars(wTrimmerJointArtPacked, wTrimmerNode, wLeftTrimmerRay, wTrimmerSizePacked, 10022);
+                        wLeftTrimmerJoint = CreateBeamTrussNode(wTrimmerJointArtPacked, wTrimmerNode, wLeftTrimmerRay, wTrimmerSizePacked, 10022);
                         if (wLeftTrimmerJoint != null)
                         {
                             int index_start_dummy = (wLeftTrimmerJoint as NcBaseNode).Attributes.Add(new NcAttribute(StringTable.Get(216970), StringTable.Get(216994), false));
@@ -386,15 +386,15 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     if (wleft != null)
                     {
-                        wLeftTrimmerJoint = ModifyKEHLEBeamGeometric(wInvMat, wLeftTrimmerRay, wleft.Bough);
+                        wLeftTrimmerJoint = TransformManualTrimmer(wInvMat, wLeftTrimmerRay, wleft.Bough);
                     }
                 }
 
                 if (wReplacement.GeometricManuelRgt == false)
                 {
-                    if (BeamInserting(wright))
+                    if (IsTrimmerAutomatic(wright))
                     {
-                        wRightTrimmerJoint = CreateTrimmerJointBars(wTrimmerJointArtPacked, wTrimmerNode, wRightTrimmerRay, wTrimmerSizePacked, 10022);
+                        wRightTrimmerJoint = CreateBeamTrussNode(wTrimmerJointArtPacked, wTrimmerNode, wRightTrimmerRay, wTrimmerSizePacked, 10022);
                         if (wRightTrimmerJoint != null)
                         {
                             int index_start_dummy = (wRightTrimmerJoint as NcBaseNode).Attributes.Add(new NcAttribute(StringTable.Get(216970), StringTable.Get(217001), false));
@@ -405,7 +405,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     if (wright != null)
                     {
-                        wRightTrimmerJoint = ModifyKEHLEBeamGeometric(wInvMat, wRightTrimmerRay, wright.Bough);
+                        wRightTrimmerJoint = TransformManualTrimmer(wInvMat, wRightTrimmerRay, wright.Bough);
                     }
                 }
 

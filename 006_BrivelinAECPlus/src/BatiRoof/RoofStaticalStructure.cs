@@ -411,7 +411,7 @@ namespace Brivelin.AECPlus.BatiRoof
 						disposable.Dispose();
 					}
 				}
-				AxisClipping.L(ref vector3List);
+				AxisClipping.SortZ(ref vector3List);
 				System.Collections.Generic.IEnumerator<Vector3> enumerator1 = vector3List.GetEnumerator();
 				try
 				{

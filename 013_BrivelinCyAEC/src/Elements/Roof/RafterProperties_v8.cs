@@ -50,7 +50,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 		eOldLayoutComType3 =	12,
 		eOldLayoutComType4 = 13,
 		eOldLayoutComType5 = 14,
-		eNothing = eNoCut
+		eNothing = eNoCut,
+		// names of another version (006's timber structure)
+		DoubleRoofCut = 15,
+		Crease = 16
 	}
 	#endregion  Enumeration eRafterCutType
 	//---------------------------------------------------------------------

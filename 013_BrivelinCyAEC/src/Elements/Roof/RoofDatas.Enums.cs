@@ -116,7 +116,10 @@ namespace Brivelin.CyAEC.Elements.Roof
   public enum eRafterRidgeType
   {
     eVertial = 0,
-    eLapJoint
+    eLapJoint,
+    // names of another version (006's timber structure)
+    Sloped,
+    Sticked
   }
 
   /// <summary>
@@ -176,7 +179,7 @@ namespace Brivelin.CyAEC.Elements.Roof
   /// <summary>
   /// eMiddle is 0 and the default. eFixPlumbDistance is 1.
   /// </summary>
-  public enum ePurlinAlignment { eMiddle = 0, eFixPlumbDistance };
+  public enum ePurlinAlignment { eMiddle = 0, eFixPlumbDistance, /* name of another version */ bu_Free = eFixPlumbDistance };
   #endregion
 
   #region Collar Beam Types
@@ -204,7 +207,9 @@ namespace Brivelin.CyAEC.Elements.Roof
     WingTrapezoidal ,
     WingTriangle,
     Shed,
-    NotUsed
+    NotUsed,
+    // name of another version (006's timber structure: a crease without purlin axes)
+    lsarei_norm
   } 
   #endregion
 
