@@ -19,7 +19,10 @@ namespace Brivelin.CyCore
       // names of other versions the 013 files use: same-meaning values, the rest added at the end.
       Exchange = 0x8,
       ChangeBegin = 0x10,
-      ChangeEnd = 0x20
+      ChangeEnd = 0x20,
+      // names of another version 006 uses
+      CanMirrorHorizontal = 0x40,
+      CanMirrorVertical = 0x80
 
    }
  

@@ -22,7 +22,10 @@ namespace Brivelin.CyCore
       // names of another version the 013 files use
       Background,
       CursorObject,
-      Wireframe
+      Wireframe,
+      // names of another version 006 uses
+      WorkPlaneChange = InvalidateView,
+      UpdateCursor = ReplaceCursor
    }
 
 }

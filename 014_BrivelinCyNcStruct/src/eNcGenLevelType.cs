@@ -16,6 +16,8 @@ namespace Brivelin.CyNcStruct
         /// <summary>
         /// Für diesen Knoten werden keine Solids erzeugt.
         /// </summary>
-        eSolidsNoGenerate = 2
+        eSolidsNoGenerate = 2,
+        // name of another version 006 uses
+        None = 3
     }
 }

@@ -30,6 +30,9 @@ namespace Brivelin.CyNcStruct
         RP_GEO = 16,
         Face = 17,
         Plan_XZ = 18,
-        eFirstPlane = 19
+        eFirstPlane = 19,
+        // names of another version 006 uses: the page through the beam's axis
+        RPT_VIEWER = eCenter,
+        beam = eCenter
     }
 }

@@ -106,7 +106,9 @@ namespace Brivelin.CyGUI.Base
         ChangedMaterial = MaterialChanged,
         Reset = PageReset,
         TextureTransformChanged = TextureTransformed,
-        UnknownChanged = Unknown
+        UnknownChanged = Unknown,
+        // name of another version 006 uses
+        Undo
     };
 
 }

@@ -10,6 +10,8 @@ namespace Brivelin.CyGUI.Base
         // names of another version the 013 files use
         Overview,
         RuntimeOnly,
-        ModalDialog
+        ModalDialog,
+        // name of another version 006 uses
+        singlePageMode
 	}
 }

@@ -72,6 +72,11 @@ namespace Brivelin.CyGUI.Base
         PROCESS_ONLY_CURRENT_PAGE = SelectedPageDataObject,
         // names of another version 002 uses
         OnOk = OnButtonApply,
-        OnCancel = Discard
+        OnCancel = Discard,
+        // names of another version 006 uses
+        Dialog,
+        CopyAndSet,
+        CopyOnly,
+        SetOnly
 	}
 }

@@ -12,6 +12,8 @@ namespace Brivelin.CyGUI.Drawing
         LinearGradient,
         PathGradient,
         CustomHatch,
-        SecondColor
+        SecondColor,
+        // name of another version 006 uses
+        NoFill = Empty
 	}
 }

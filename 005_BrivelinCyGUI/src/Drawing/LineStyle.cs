@@ -13,6 +13,8 @@ namespace Brivelin.CyGUI.Drawing
         CustomTemplateExcursion,
         EndArrow1,
         // names of other versions the 013 files use, added at the end.
-        Thick
+        Thick,
+        // name of another version 006 uses
+        CustomeStyle = CustomTemplate
 	}
 }

@@ -32,7 +32,9 @@ namespace Brivelin.CyCore.Tools
         public enum PolyType
         {
             Open,
-            Closed
+            Closed,
+            // name of another version 006 uses
+            None
         }
 
         #endregion

@@ -40,7 +40,9 @@ namespace Brivelin.CyAEC.Elements
 		UpstandBeam = 8,
 		// the insertion wall types of other versions (IsInsertionWall reads them as a range).
 		MasterExternal = 9,
-		MasterInternal = 10
+		MasterInternal = 10,
+		// name of another version 006 uses
+		nwSingleWall = Outer
 	}
 	public enum bearerAreaType
 	{

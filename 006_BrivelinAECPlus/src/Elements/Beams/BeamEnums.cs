@@ -41,7 +41,8 @@ public enum eBeamOrientation
 public enum eBeamPositionType
 {
     eTimberPartsList,
-    eTimberJoineryMachineList
+    eTimberJoineryMachineList,
+    eJobCardMeasurements
 }
 
 /// <summary>

@@ -35,7 +35,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// <summary> The living surface colour </summary>
 		LivingSurface,	
 		/// <summary> the outside surface colour </summary>
-		OuterSurface
+		OuterSurface,
+		// names of another version 006 uses
+		GypsumBoard = InternalCladding,
+		Unknown
 	};
 	#endregion
 
@@ -56,7 +59,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// <summary>HipValleyRafter</summary>
 		HipValleyRafter = 5,
 		/// <summary> CollarBoard </summary>
-		CollarBoard = 6
+		CollarBoard = 6,
+		// names of another version 006 uses
+		ePurlin = CentrePurlin,
+		eTie = 7
 	};
 	#endregion
 
@@ -116,7 +122,10 @@ namespace Brivelin.CyAEC.Elements.Roof
   public enum eRafterRidgeType
   {
     eVertial = 0,
-    eLapJoint
+    eLapJoint,
+    // names of another version 006 uses
+    eRidge,
+    eRafter
   }
 
   /// <summary>
@@ -188,7 +197,9 @@ namespace Brivelin.CyAEC.Elements.Roof
     BothSides = 0,
     Central,
     Left,
-    Right
+    Right,
+    // name of another version 006 uses
+    eDuplicate = BothSides
   }
   #endregion
 
@@ -223,7 +234,11 @@ namespace Brivelin.CyAEC.Elements.Roof
     onlyDormers,
 
     /// <summary>Nur die f√ºr alle Dachfl√§chen mit evtl. 2 Lochfenster</summary>
-    onlyRoofSurfaces 
+    onlyRoofSurfaces,
+
+    // names of another version 006 uses: the parent roof clipped without its dormers, a dormer's own void
+    ClippedParent = onlyRoofSurfaces,
+    Void = onlyDormers
   };
   #endregion
 
@@ -277,7 +292,9 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// </summary>
 		None,
 		HoleRoof,
-		OuterRoof
+		OuterRoof,
+		// name of another version 006 uses (the option that builds the soffit plates too)
+		OnlySoffit = HoleRoof
 	};
   #endregion
 

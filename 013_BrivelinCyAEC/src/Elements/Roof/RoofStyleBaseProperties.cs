@@ -947,7 +947,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 			/// </summary>
 			All                = 0,        
 			NoDormer           = 1,  
-			GlobalCoordinates  = 2
+			GlobalCoordinates  = 2,
+			// names of another version 006 uses (its IncludeDormers branch stops the search at the dormers)
+			IncludeDormers     = NoDormer,
+			Global             = GlobalCoordinates
 		}
 	}
 }

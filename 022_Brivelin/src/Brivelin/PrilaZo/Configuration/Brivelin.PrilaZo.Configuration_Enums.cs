@@ -29,7 +29,9 @@ namespace Brivelin.PrilaZo.Configuration
     , PlugIn
     , Session,
     // names of other versions the 013 files use: same-meaning values, the rest added at the end.
-    Tools
+    Tools,
+    // name of another version 006 uses for the elements' default dialog data
+    AEC = DefaultDialogData
   }
 
   /// <summary>
