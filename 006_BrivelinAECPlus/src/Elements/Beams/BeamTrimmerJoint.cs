@@ -488,7 +488,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 
 								// Potential Chimney
 								BaseObjectCollList chimList = null;
-								bRS.GetCustomChimneyList(ref chimList);
+								bRS.CollectChimneys(ref chimList);
 								if (chimList != null && chimList.Count > 0)
 								{
 									IIBaseObjectEnumerator iChimEnum = chimList.GetEnumerator();

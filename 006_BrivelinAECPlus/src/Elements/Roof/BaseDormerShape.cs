@@ -153,7 +153,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                         }
                         if (viewAECProperties != null)
                         {
-                            new RoofReplacementDraw(this).L(viewMan, viewAECProperties);
+                            new RoofReplacementDraw(this).InsertFullRoof2D(viewMan, viewAECProperties);
                         }
                         else
                         {
@@ -218,7 +218,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         public override int AddChildElement(IAECElement childElement, bool undoRedo)
         {
             int result = base.AddChildElement(childElement, undoRedo);
-            BaseRoofShape.YL(childElement, this);
+            BaseRoofShape.SetSectionParent(childElement, this);
             return result;
         }
 
@@ -408,7 +408,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         public override AECElement CloneWithChildren(TypeList types, bool recursive, Type recursiveStop, bool guidsBeOver)
         {
             BaseDormerShape baseDormerShape = base.CloneWithChildren(null, true, recursiveStop, guidsBeOver) as BaseDormerShape;
-            BaseRoofShape.OL(baseDormerShape, this);
+            BaseRoofShape.CopySectionReferences(baseDormerShape, this);
             baseDormerShape.CopyWallReferencesFrom(this);
             return baseDormerShape;
         }
@@ -455,7 +455,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 {
                     dormerShapeProperties.ClearBuffer();
                 }
-                BaseRoofShape.OL(this);
+                BaseRoofShape.SetSectionParents(this);
             }
             catch (Exception ex)
             {

@@ -849,7 +849,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             try
             {
                 // aktuell vorhandene Dachflächen erfassen
-                BaseObjectCollList existsSurfaceElements = this.FindChildrenOnlyNotGeometricManuel(childType, false);
+                BaseObjectCollList existsSurfaceElements = ComponentBaseUtils.FindChildrenOnlyNotGeometricManuel(this, childType, false);
 
                 // die aktuelle Elementanzahl
                 int curSurfNum = 0;
@@ -1224,7 +1224,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
 
             // vorhandene Ortgangsteine
-            BaseObjectCollList cutElements = this.FindChildrenOnlyNotGeometricManuel(typeof(BeamTrimmerJoint), true);
+            BaseObjectCollList cutElements = ComponentBaseUtils.FindChildrenOnlyNotGeometricManuel(this, typeof(BeamTrimmerJoint), true);
             BaseObjectCollList cutPointList = new BaseObjectCollList();
             foreach (BeamTrimmerJoint btrimmer in cutElements)
             {
@@ -1326,6 +1326,25 @@ namespace Brivelin.AECPlus.Elements.Roof
                     }
                 }
             }
+        }
+
+        /// <summary>
+        /// Drops the crease's temporary surface lists before its surfaces are made anew.
+        /// </summary>
+        internal void ClearChildSurfaces()
+        {
+            tempLocalSurfaceList = new Poly3List();
+            tempGlobalSurfaceList = new Poly3List();
+        }
+
+        /// <summary>
+        /// Takes the temporary surface lists again from the child surfaces, in the crease's
+        /// current matrix.
+        /// </summary>
+        internal void UpdateSurfaceChildren()
+        {
+            this.CalcCurrentMatrix();
+            this.ComputeRoofSurfaceParameters();
         }
 
         internal void CalcCurrentMatrix()

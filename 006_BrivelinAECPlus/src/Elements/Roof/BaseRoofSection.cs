@@ -79,7 +79,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 			}
 			// Creases must be calculated before the loop below reads RoofCreases and LastCrease.
 			ss.CalcCreases();
-			ss.YL();
+			ss.UpdateCreaseReferences();
 			if (rsp != null)
 			{
 				BATIRoof.Crease StandardCrease = null;
@@ -508,7 +508,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 				{
 					c1Crease.IsManuel=true;
 				}
-				brc.YL(c1Crease);
+				brc.CreateRoofArea(c1Crease);
 				BaseObjectCollList l=brc.FindChildren(typeof(BaseRoofSurface),false);
 				if(l.Count>0)
 				{

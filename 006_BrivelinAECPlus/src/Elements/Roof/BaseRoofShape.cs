@@ -469,7 +469,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                         BaseRoofCrease crease               = tiles.FindParent( typeof( BaseRoofCrease)) as BaseRoofCrease;
                         if ( crease != null)
                         {
-                            crease.CreateSurfaces();
+                            crease.CreateOrUpdateRoofSurfaces();
                             BaseObjectCollList songList     = crease.FindChildren( typeof( BaseRoofSurface), false);
                             if ( songList.Count > 0)
                             {
@@ -628,7 +628,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 			}
         }
 
-        public    bool                              ReplaceRoofInDocument( bool computeRoofsurfaces, BFoil foil)                  
+        public    bool                              ReplaceRoofInDocument( bool computeRoofsurfaces = true, BFoil foil = null)                  
         {
             DormerToolBase.ClearRoofSurfaceBuffer(  );
 
@@ -869,10 +869,10 @@ namespace Brivelin.AECPlus.Elements.Roof
                         newCreaseSec.CopyValuesFrom( creaseSec);
 
                         newCreaseSec.OnReconstructReferences();
-                        newRoofSection.AddCrease( newCreaseSec);
+                        newRoofSection.AddCreaseElement( newCreaseSec);
                     }
                 }
-                properties.CalcRoofEdgeInfos();
+                this.CalcRoofEdgeInfos();
             }
             catch( System.Exception e)
             {
@@ -1282,7 +1282,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                     BaseDormerShape oldDormer   = oldDormerList[i] as BaseDormerShape;
                     BaseDormerShape newDormer   = newDormerList[i] as BaseDormerShape;
 
-                    newDormer.CopyDependenciesFrom( oldDormer);
+                    newDormer.CopyWallReferencesFrom( oldDormer);
                 }
                 catch ( System.Exception e)
                 {
@@ -2558,7 +2558,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         {
             try
             {
-                Poly2 c_Outline                         = BaseRoofSurface.GetChimneyOutline( chim);
+                Poly2 c_Outline                         = BaseRoofSurface.GetPolyTopProjektion( chim);
                 foreach ( BaseRoofSurface roofSurface in surfaces)
                 {
                     // Verge surfaces never get chimney holes.
@@ -2567,7 +2567,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
                     if ( new Poly2( roofSurface.RoofSurface as Poly3).IsAnyPointInside( c_Outline))
                     {
-                        GarmeZoSurface c1Surface     = roofSurface.CreateChimneyHole( c_Outline, chim);
+                        GarmeZoSurface c1Surface     = roofSurface.createChimneyHole( c_Outline, chim);
                         if ( c1Surface != null)
                         {
                             roofSurface.RoofSurface.AddHole( c1Surface);
@@ -2704,7 +2704,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         private void     ResetSurfaces( BaseObjectCollList surfaces)
         {
             foreach ( BaseRoofSurface surface in surfaces)
-                surface.ResetRoofSurface();
+                surface.removeHoles();
         }
 
         private void     UpdateBeamMaterial( AECNcNodeElement ncNode)
@@ -2850,11 +2850,11 @@ namespace Brivelin.AECPlus.Elements.Roof
                         crease.tempPurlinAxisList   = null;
                         crease.ClearChildSurfaces();
                         crease.ParentSectionElement.tempChimneyList.Clear();
-                        crease.CreateSurfaces();
+                        crease.CreateOrUpdateRoofSurfaces();
 
                         BaseObjectCollList doubleCreases    = crease.FindChildren( typeof( BaseDoubleRoofCrease), false);
                         if ( doubleCreases.Count > 0)
-                            ( doubleCreases[0] as BaseDoubleRoofCrease).CreateSurfaces();
+                            ( doubleCreases[0] as BaseDoubleRoofCrease).CreateOrUpdateRoofSurfaces();
 
                         crease.UpdateSurfaceChildren();
 
@@ -2935,7 +2935,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 if ( ( ShapeProps as RoofStyleBaseProperties).SurfacesOptions != eVisibleSurfaceOptions.None)
                 {
                     foreach ( BaseRoofSurface roofSurface in roofSurfaces)
-                        BaseRoofSurfacePlate.CreatePlates( roofSurface, oldPlates);
+                        BaseRoofSurfacePlate.UpdateSurfacePlates( roofSurface, oldPlates);
                 }
 
                 foreach ( AECElement plate in oldPlates)
@@ -3101,7 +3101,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
                 foreach ( BaseChimney chim in chimneyList)
                 {
-                    Poly2 c_Outline                     = BaseRoofSurface.GetChimneyOutline( chim);
+                    Poly2 c_Outline                     = BaseRoofSurface.GetPolyTopProjektion( chim);
                     foreach ( BaseRoofSurface roofSurface in surfaces)
                     {
                         if ( roofSurface.ParentCreaseElement.CreaseProperties.Data.IsVerge)
@@ -3164,7 +3164,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                     }
                 }
                 BaseDormerShape dormerTemp      = new BaseDormerShape( dormer.Document, dormerProps.Typ, parentSection, dormerProps.LocalPosition, false, addedProps);
-                dormerTemp.SetRoofSections( shapProps.RoofSections);
+                dormerTemp.CreateSectionsFromTemplate( shapProps.RoofSections);
                 dormerTemp.Document             = dormer.Document;
 
                 BaseObjectCollList dormerChildren   = dormer.FindChildren( typeof ( BaseWall), false);
@@ -3176,7 +3176,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 }
 
                 dormerChildren              = dormerTemp.FindChildren( typeof ( BaseWall), false);
-                dormerTemp.SetDormerWalls( dormerChildren);
+                dormerTemp.AssignWallLayouts( dormerChildren);
 
                 return dormerTemp;
             }

@@ -67,7 +67,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
 					viewMan.InsertVisualizationObject(this, visObj);
 				}
 			} catch (Exception e) {
-				Logging.Log(this, A.SL.L(208806), e.StackTrace);
+				Logging.Log(this, A.SL.L(208806), e.StackTrace, LoggingType.Unspecified);
 			}
 		}
 		public override bool AddCustomTasks(CustomTaskList customTasks) {
@@ -259,7 +259,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
 										// Each roof opening is merged into the clipped holes, so
 										// the plate also leaves out roof openings; when the union
 										// returns no contour the earlier hole list is kept.
-										Poly2Ex result = Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, clipPoly2Ex, holePoly2Ex);
+										Poly2Ex result = new Poly2Ex(Poly2Clipper.Clip(Poly2Clipper.OperationType.Union, clipPoly2Ex, holePoly2Ex));
 										if (result != null) {
 											if (result.Contours.Count > 0) {
 												newPoly2List = new Poly2List();
@@ -374,8 +374,8 @@ namespace Brivelin.AECPlus.Elements.Roof {
 								// face on its own, giving one entry per outline with positive
 								// overlap.
 								foreach (Poly2 item in soffitPoly2List) {
-									Poly2Ex result = Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, new Poly2Ex(
-										outPoly2), new Poly2Ex(item));
+									Poly2Ex result = new Poly2Ex(Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, new Poly2Ex(
+										outPoly2), new Poly2Ex(item)));
 									if (result != null) {
 										if (result.Area > 0) {
 											poly3ExList.Add(result);

@@ -125,7 +125,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                                 // When cutting is on, a surface is split at RoofsCutHeight. The
                                 // unreplaced parts are filled and outlined. Only the edges of the
                                 // replaced parts are kept, to be drawn as edges above the cut.
-                                if (aRs.GetCoveringRafterSnAds(aProp.RoofsCutHeight, out aUnReplace, out aReplace))
+                                if (aRs.InterVertical(aProp.RoofsCutHeight, out aUnReplace, out aReplace))
                                 {
                                     aSnAdsUnReplace.AddRange(aUnReplace);
                                     aSnAdsReplace.AddRange(aReplace);
@@ -176,7 +176,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                                 // Without cutting, the whole transposed surface is drawn. Tag
                                 // holds the source surface, because DrawCoveringPitchLines needs
                                 // it to find the reference edge.
-                                Poly3Ex aPoly = BaseRoofSurface.GetRoofSurfaceTransposed(aRs.RoofSurface);
+                                Poly3Ex aPoly = BaseRoofSurface.ConvertC1Surface(aRs.RoofSurface);
                                 if (aPoly != null)
                                 {
                                     aPoly.Tag = aRs;
@@ -449,6 +449,23 @@ namespace Brivelin.AECPlus.Elements.Roof
             {
                 return null;
             }
+        }
+
+        /// <summary>
+        /// The roof covering in plan: fills, pitch lines, outlines and the edges above the cut.
+        /// </summary>
+        internal void InsertFullRoof2D(ViewMan2D aVM, ViewAECProperties aProp)
+        {
+            DrawCoveringRafters(aVM, aProp);
+        }
+
+        /// <summary>
+        /// The timber side of the roof in plan: the beams draw themselves, so here only the
+        /// isobaric lines on the internal cladding below the rafters.
+        /// </summary>
+        internal void InsertTimberParts2D(ViewMan2D aVM, ViewAECProperties aProp)
+        {
+            DrawRoofIsobaire(aVM, aProp);
         }
 
         /// <summary>

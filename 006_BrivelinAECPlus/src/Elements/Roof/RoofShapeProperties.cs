@@ -143,7 +143,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             BaseRoofShape roof = theRoofBuffer;
             if (roof != null)
             {
-                roof.ApplyData(this);
+                roof.ApplyDataToRoofShape(this);
             }
         }
         /// <summary>
@@ -158,7 +158,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             if (null != roof)
             {
                 //apply all current data
-                roof.ApplyData(this);
+                roof.ApplyDataToRoofShape(this);
                 // Sections are cleared and refilled from the buffer's children, so the preview
                 // reflects the live sections instead of the copied ones.
                 RoofStyleProperties rprops = new RoofStyleProperties(this);
@@ -200,7 +200,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 BaseRoofShape broofShape = theRoofBuffer;
                 if (broofShape != null)
                 {
-                    broofShape.ApplyData(this);
+                    broofShape.ApplyDataToRoofShape(this);
                     //apply all current data
                     RoofStyleProperties rprops = roof.RoofProps as RoofStyleProperties;
                     rprops.RoofSections.Clear();

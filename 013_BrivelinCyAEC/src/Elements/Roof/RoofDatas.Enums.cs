@@ -277,7 +277,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// <summary>
 		/// Implicit value 7, the last member.
 		/// </summary>
-		AboveCladding
+		AboveCladding,
+
+		/// <summary>name of another version 006 uses for the internal cladding layer</summary>
+		POLE_LYRCLAD = AboveInternalCladding
 	};
     #endregion
 
