@@ -31,6 +31,9 @@ namespace Brivelin.CyNcStruct
         Face = 17,
         Plan_XZ = 18,
         eFirstPlane = 19,
+        // names of another version 006 uses: the page through the beam's axis
+        RPT_VIEWER = eCenter,
+        beam = eCenter,
         // Namen einer anderen Version (006, Dachtragwerk)
         ePageVert = 20,
         XZ = 21

@@ -35,7 +35,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// <summary> The living surface colour </summary>
 		LivingSurface,	
 		/// <summary> the outside surface colour </summary>
-		OuterSurface
+		OuterSurface,
+		// names of another version 006 uses
+		GypsumBoard = InternalCladding,
+		Unknown
 	};
 	#endregion
 
@@ -56,7 +59,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// <summary>HipValleyRafter</summary>
 		HipValleyRafter = 5,
 		/// <summary> CollarBoard </summary>
-		CollarBoard = 6
+		CollarBoard = 6,
+		// names of another version 006 uses
+		ePurlin = CentrePurlin,
+		eTie = 7
 	};
 	#endregion
 
@@ -117,6 +123,9 @@ namespace Brivelin.CyAEC.Elements.Roof
   {
     eVertial = 0,
     eLapJoint,
+    // names of another version 006 uses
+    eRidge,
+    eRafter,
     // names of another version (006's timber structure)
     Sloped,
     Sticked
@@ -191,7 +200,9 @@ namespace Brivelin.CyAEC.Elements.Roof
     BothSides = 0,
     Central,
     Left,
-    Right
+    Right,
+    // name of another version 006 uses
+    eDuplicate = BothSides
   }
   #endregion
 
@@ -228,7 +239,11 @@ namespace Brivelin.CyAEC.Elements.Roof
     onlyDormers,
 
     /// <summary>Nur die f√ºr alle Dachfl√§chen mit evtl. 2 Lochfenster</summary>
-    onlyRoofSurfaces 
+    onlyRoofSurfaces,
+
+    // names of another version 006 uses: the parent roof clipped without its dormers, a dormer's own void
+    ClippedParent = onlyRoofSurfaces,
+    Void = onlyDormers
   };
   #endregion
 
@@ -267,7 +282,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// <summary>
 		/// Implicit value 7, the last member.
 		/// </summary>
-		AboveCladding
+		AboveCladding,
+
+		/// <summary>name of another version 006 uses for the internal cladding layer</summary>
+		POLE_LYRCLAD = AboveInternalCladding
 	};
     #endregion
 
@@ -282,7 +300,9 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// </summary>
 		None,
 		HoleRoof,
-		OuterRoof
+		OuterRoof,
+		// name of another version 006 uses (the option that builds the soffit plates too)
+		OnlySoffit = HoleRoof
 	};
   #endregion
 
