@@ -405,7 +405,7 @@ namespace Brivelin.AECPlus.BatiRoof
             Matrix34 mat = Matrix34.RotationZ(CyMath.Util.Cos(-pitch), CyMath.Util.Sin(-pitch));
                    mat *= Matrix34.Translation(startPoint.x, startPoint.y, 0.0);
 
-            Vector3 result = rot.MultPointUV(firstLathPoint.x, firstLathPoint.y, 0.0);
+            Vector3 result = rot.MultPoint(firstLathPoint.x, firstLathPoint.y, 0.0);
             double dist = result.x + this.FirstLathingDistance;
             return dist;
 

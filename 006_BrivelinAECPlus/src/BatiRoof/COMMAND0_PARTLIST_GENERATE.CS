@@ -120,8 +120,8 @@ namespace Brivelin.AECPlus.BatiRoof
 				AECNcNodeElement seg = obj as AECNcNodeElement;
 				if (null != seg)
 				{
-					NcBaseBough bough = tree.Root.InsertBough((NcBough)seg.Bough);
-					NcNodeAttributeCollection attributes = bough.Attributes;
+					NcNode bough = tree.Root.InsertBough((NcNode)seg.Bough);
+					NcAttributeCollection attributes = bough.Attributes;
 					attributes.SetValue("Material", seg.Material.Name, false);
 				}
 			}
@@ -143,8 +143,8 @@ namespace Brivelin.AECPlus.BatiRoof
 					}
 					else
 					{
-						NcBaseBough bough = tree.Root.InsertBough((NcBough)seg.Bough);
-						NcNodeAttributeCollection attributes = bough.Attributes;
+						NcNode bough = tree.Root.InsertBough((NcNode)seg.Bough);
+						NcAttributeCollection attributes = bough.Attributes;
 						attributes.SetValue("Material", seg.Material.Name, false);
 					}
 				}
@@ -166,7 +166,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			}
 
 			NcNode newAllRoofNode = element.Bough.Clone() as NcNode;
-			NcNodeAttributeCollection attributes = newAllRoofNode.Attributes;
+			NcAttributeCollection attributes = newAllRoofNode.Attributes;
 			attributes.SetValue("Material", element.Material.Name, false);
 
 			return newAllRoofNode;
@@ -244,7 +244,7 @@ namespace Brivelin.AECPlus.BatiRoof
 		public WoodenPartListData()
 		{
 			CyDialogDefaultsEventArgs args = new CyDialogDefaultsEventArgs();
-			args.ConfigCategory = GlobalConfig.Categories[GlobalConfig.GetCategoryName(CyConfigCategoryType.User, this)];
+			args.ConfigCategory = GlobalConfig.Categories[GlobalConfig.GetCategoryName(CyConfigCategoryType.DefaultDialogData, this)];
 
 			bool result = ReadDefaults(args);
 		}

@@ -779,13 +779,13 @@ namespace Brivelin.AECPlus.BatiRoof
 			double ang = 90.0;
 			switch(type)
 			{
-				case eRafterCutType.eDiagonal:
+				case eRafterCutType.eNoCut:
 					ang = Util.RadiansToDegrees(this.Pitch) - 90.0;
 					break;
-				case eRafterCutType.eNormalToBorder:
+				case eRafterCutType.eVertical:
 					ang = -90;
 					break;
-				case eRafterCutType.eSquare:
+				case eRafterCutType.eHorizontal:
 					ang = 0;
 					break;
 				case eRafterCutType.eNormalToCrease:
@@ -881,9 +881,9 @@ namespace Brivelin.AECPlus.BatiRoof
 			dLen /= 100.0;
 			// A second cut is made only when the head cut does not already reach through the full
 			// rafter height.
-			if(Rafter.CutType2 != eRafterCutType.eNoCut && Rafter.CutType1 != eRafterCutType.eSquare && Rafter.Height - dLen > 0.001)
+			if(Rafter.CutType2 != eRafterCutType.eNoCut && Rafter.CutType1 != eRafterCutType.eHorizontal && Rafter.Height - dLen > 0.001)
 			{
-				if(Rafter.CutType2 == eRafterCutType.eSquare)
+				if(Rafter.CutType2 == eRafterCutType.eHorizontal)
 					cutAngle = 0.0;
 				else
 					cutAngle = Util.DegreesToRadians(Util.RadiansToDegrees(Pitch) - Util.RadiansToDegrees(Rafter.CutAngle2));
@@ -993,8 +993,8 @@ namespace Brivelin.AECPlus.BatiRoof
 			else
 			{
 				// eine RafterRidgeType auf eSquare setzen, wenn kein Nachbar Crease vorhanden ist.
-				RafterRidgeType = eRafterRidgeType.eSquare;
-				double sw = LayerDistance + SectionWidth - RafterRidgeCutProjection;
+				RafterRidgeType = eRafterRidgeType.eVertial;
+				double sw = LayerDistance + SectionWidth - ParentSection.RafterRidgeCutProjection;
 				Lpur2 = new Line2(sw, 0, sw, 100);
 			}
 			

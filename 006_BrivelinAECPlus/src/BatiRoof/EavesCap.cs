@@ -297,7 +297,7 @@ namespace Brivelin.AECPlus.BatiRoof {
                 }
                 else {
                     RafterRidgeType = eRafterRidgeType.eNone;
-                    var larrLn5End = LayerDistance + SectionWidth - RafterRidgeCutProjection;
+                    var larrLn5End = LayerDistance + SectionWidth - ParentSection.RafterRidgeCutProjection;
                     larrLineList5 = new Line2(larrLn5End, 0.0, larrLn5End, 100.0);
                 }
                 if (spikeLine.IntersectLine(larrLineList5, tmpLn3Start) != Line2.IntersectLineResult.None) {

@@ -150,7 +150,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			// with the rafter; this needs ParentCrease to be set.
 			if (mCreate)
 			{
-				if (ParentCrease.InfPurlin != null) ParentCrease.InfPurlin.LocationType = ePurlinLocationType.WithRafter;
+				if (ParentCrease.InfPurlin != null) ParentCrease.InfPurlin.LocationType = ePurlinLocationType.eRotatedLocal;
 			}
 			return RetValue;
 		}//----------------------------------------------------------------------------);

@@ -24,6 +24,15 @@ namespace Brivelin.AECPlus.BatiRoof
 
     public class RoofEdgeListData : ReportData, ICyDialogPageProvider, ICyDialogDefaultsProvider
     {
+        /// <summary>
+        /// Edge type ids (GarmeZoEdgeInfo.TypeID) as RoofEdgeListElements counts them.
+        /// </summary>
+        private static class EdgeType
+        {
+            public const int Eave = 1, Ridge = 2, HalfRidge = 3, StandardEave = 4, Step = 6, ReverseStep = 7,
+                PositiveHip = 8, NegativeHip = 9, Hole = 11;
+        }
+
         private BaseObjectCollList mRoofCollection = new BaseObjectCollList();
         #region public methods
         public static RoofEdgeListData Empty = new RoofEdgeListData();	// static initialization
@@ -34,7 +43,7 @@ namespace Brivelin.AECPlus.BatiRoof
         {
             // Setup dialog defaults for persistent members from the configuration category of this type
             CyDialogDefaultsEventArgs args = new CyDialogDefaultsEventArgs();
-            args.ConfigCategory = GlobalConfig.Categories[GlobalConfig.GetCategoryName(CyConfigCategoryType.Ex, this)];
+            args.ConfigCategory = GlobalConfig.Categories[GlobalConfig.GetCategoryName(CyConfigCategoryType.DefaultDialogData, this)];
             bool result = this.ReadDefaults(args);
         }
 
@@ -87,7 +96,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch(Exception ex)
             {
-                this.Log(  ex.StackTrace, LoggingType.Debug );
+                Logging.Log(this, ex.StackTrace, LoggingType.Debug);
                 // Exceptions are logged and reported only through the false return.
                 return false;
             }

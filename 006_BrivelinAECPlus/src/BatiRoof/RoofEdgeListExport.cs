@@ -13,10 +13,10 @@ namespace Brivelin.AECPlus.BatiRoof {
 
         public override ExportError Write(ExportMode exportMode) {
 
-            // Returns eProperties when the report data is not RoofEdgeListData.
+            // Returns AppError when the report data is not RoofEdgeListData.
             RoofEdgeListData RoofEdgeListProps = Props as RoofEdgeListData;
             if (RoofEdgeListProps == null)
-                return ExportError.eProperties;
+                return ExportError.AppError;
 
             RoofEdgeListElements RoofEdgeList = new RoofEdgeListElements(RoofEdgeListProps.RoofCollection);
 
@@ -24,7 +24,7 @@ namespace Brivelin.AECPlus.BatiRoof {
 
             // A target file is chosen only in create mode. Other modes go straight to the base
             // writer with the list already built.
-            if (exportMode == ExportMode.eCreate) {
+            if (exportMode == ExportMode.Printer) {
 				if (!GetExportFile())
 					return ExportError.PrintErrorExportFile;
 			}

@@ -234,7 +234,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             catch(Exception ex)
             {
-                this.Log(  ex.StackTrace, LoggingType.Debug );
+                Logging.Log(this, ex.StackTrace, LoggingType.Debug);
             }
         }
 

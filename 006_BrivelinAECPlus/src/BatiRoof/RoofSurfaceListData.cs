@@ -45,7 +45,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			CyDialogDefaultsEventArgs eventArgs = new CyDialogDefaultsEventArgs();
 			// The category name is resolved from this plug-in type, so defaults are read from its
 			// own defaults category.
-			eventArgs.ConfigCategory = GlobalConfig.Categories[GlobalConfig.GetCategoryName(CyConfigCategoryType.PlugInDefaults, this)];
+			eventArgs.ConfigCategory = GlobalConfig.Categories[GlobalConfig.GetCategoryName(CyConfigCategoryType.DefaultDialogData, this)];
 			bool result = ReadDefaults(eventArgs);
 		} // Constructor
 		//

@@ -21,13 +21,13 @@ namespace Brivelin.AECPlus.BatiRoof {
 
             RoofSurfaceListData RoofSurfaceListProps = Props as RoofSurfaceListData;
             if (RoofSurfaceListProps == null)
-                return ExportError.eProperties;
+                return ExportError.AppError;
 
             RoofSurfaceListElements RoofSurfaceList = new RoofSurfaceListElements(RoofSurfaceListProps.RoofCollection);
 
             genericExportList = RoofSurfaceList.GetRoofSurfaceList();
 
-            if (exportMode == ExportMode.eCreate) {
+            if (exportMode == ExportMode.Printer) {
 				if (!GetExportFile())
 					return ExportError.PrintErrorExportFile;
 			}

@@ -40,7 +40,7 @@ namespace Brivelin.AECPlus.BatiRoof
         private IContainer components;
 
         /// <summary>
-        /// The list must hold only RoofSurfaceValue objects. Any other element fails the cast in
+        /// The list must hold only RoofSurfaceListData.DrawData objects. Any other element fails the cast in
         /// OnLoad, and loading stops there.
         /// </summary>
         public RoofSurfaceListPreviewDlg( ArrayList roofSurValColl )
@@ -187,20 +187,20 @@ namespace Brivelin.AECPlus.BatiRoof
             try
             {
                 this.Text = ResourceHelper.GetString( "ShowRoofSurSta" );
-                foreach( RoofSurfaceValue ml in this.items )
+                foreach( RoofSurfaceListData.DrawData ml in this.items )
                 {
                     UltraListViewGroup tGroup = new UltraListViewGroup();
-                    tGroup.Key = ml.Surface + @";" + ml.NccName;
+                    tGroup.Key = ml.Key + @";" + ml.MasterID;
 
-                    ListViewGroup group = new ListViewGroup( ml.Surface + @";" + ml.NccName );
+                    ListViewGroup group = new ListViewGroup( ml.Key + @";" + ml.MasterID );
                     // The header and the key are built the same way, so both list views name a
                     // roof's group identically. The surface ID is only appended when RsFlag is
                     // set.
-                    if( ml.RsFlag )
+                    if( ml.Escape )
                     {
-                        group.Header += @";" + ResourceHelper.GetString( "RoofSurface" ) + @"ID:" + ml.RsOsid + @" 属性";
+                        group.Header += @";" + ResourceHelper.GetString( "RoofSurface" ) + @"ID:" + ml.MasterID + @" 属性";
 
-                        tGroup.Key += @";" + ResourceHelper.GetString( "RoofSurface" ) + @"ID:" + ml.RsOsid + @" 属性";
+                        tGroup.Key += @";" + ResourceHelper.GetString( "RoofSurface" ) + @"ID:" + ml.MasterID + @" 属性";
                     }
 
                     int groupID = this.ultraListView1.Groups.Add( tGroup );
@@ -232,12 +232,12 @@ namespace Brivelin.AECPlus.BatiRoof
                     // surface with VertRoofSurfaces[i] and HoriRoofSurfaces[i], so both lists need
                     // at least as many entries as there are surfaces here. Otherwise the indexer
                     // throws, and the catch below ends the whole load.
-                    foreach( GarmeZoSurface rs in ( Poly3List )ml.RoofSurfaces[0] )
+                    foreach( GarmeZoSurface rs in ( Poly3List )ml.surValues[0] )
                     {
                         Poly2List polyList = new Poly2List();
                         int os = polyList.Add( new Poly2( ( Poly3 )rs ) );
 
-                        Poly2List chartList = this.GetMyPoly2List( ToPoly2( ( Poly3List )ml.RoofSurfaces[0] ), Color.LightGray, Color.Gray );
+                        Poly2List chartList = this.GetMyPoly2List( ToPoly2( ( Poly3List )ml.surValues[0] ), Color.LightGray, Color.Gray );
                         Poly2 rsByG = new Poly2( ( Poly3 )rs );
                         // Tagging the first point red marks the current surface, so it stands out
                         // against the gray copies of all surfaces in the overview thumbnail.
@@ -251,8 +251,8 @@ namespace Brivelin.AECPlus.BatiRoof
                         Bitmap imgRS = RoofSurfaceListData.DrawIt( polyList, Color.Red, 64, 64 );
 
 
-                        Poly2List vertExtruList = ToPoly2( ( Poly3List )ml.VertRoofSurfaces[i] );
-                        Poly2List horiExtruList = ToPoly2( ( Poly3List )ml.HoriRoofSurfaces[i] );
+                        Poly2List vertExtruList = ToPoly2( ( Poly3List )ml.nsurValues[i] );
+                        Poly2List horiExtruList = ToPoly2( ( Poly3List )ml.idealsurValues[i] );
 
                         Poly2List h = this.GetMyPoly2List( vertExtruList, Color.White, Color.DarkGray );
                         h.AddRange( this.GetMyPoly2List( horiExtruList, Color.LightSkyBlue ) );
@@ -262,8 +262,8 @@ namespace Brivelin.AECPlus.BatiRoof
                         v.AddRange( this.GetMyPoly2List( vertExtruList, Color.Chartreuse ) );
                         Bitmap imgHL = RoofSurfaceListData.DrawIt( v, Color.Transparent, 64, 64 );
 
-                        double vl = this.GetExtruArea( ( Poly3List )ml.VertRoofSurfaces[i] );
-                        double hl = this.GetExtruArea( ( Poly3List )ml.HoriRoofSurfaces[i] );
+                        double vl = this.GetExtruArea( ( Poly3List )ml.nsurValues[i] );
+                        double hl = this.GetExtruArea( ( Poly3List )ml.idealsurValues[i] );
 
                         UltraListViewSubItem itemImage1 = new UltraListViewSubItem( "", null );
                         itemImage1.Appearance.Image = imgRS;
@@ -310,13 +310,13 @@ namespace Brivelin.AECPlus.BatiRoof
                             int j = 0;
                             foreach( GarmeZoSurface rsRS in rs.Holes )
                             {
-                                double vlRS = this.GetExtruArea( ( Poly3List )ml.VertRoofSurfaces[i], j );
-                                double hlRS = this.GetExtruArea( ( Poly3List )ml.HoriRoofSurfaces[i], j );
+                                double vlRS = this.GetExtruArea( ( Poly3List )ml.nsurValues[i], j );
+                                double hlRS = this.GetExtruArea( ( Poly3List )ml.idealsurValues[i], j );
 
                                 Poly2List polyListRS = new Poly2List();
                                 polyListRS.Add( new Poly2( ( Poly3 )rsRS ) );
 
-                                Poly2List chartListRS = this.GetMyPoly2List( ToPoly2( ( Poly3List )ml.RoofSurfaces[0] ), Color.LightGray, Color.Gray );
+                                Poly2List chartListRS = this.GetMyPoly2List( ToPoly2( ( Poly3List )ml.surValues[0] ), Color.LightGray, Color.Gray );
 
                                 rsByG = new Poly2( ( Poly3 )rs );
                                 rsByG.Points[0].Tag = Color.LightCoral;

@@ -530,9 +530,9 @@ namespace Brivelin.AECPlus.BatiRoof
                 }
                 oppCrease = OppoSection.LastCrease;
                 TemplatePurlin rp = RidgePurlin;
-                if (rp.LocationType == ePurlinLocationType.eStandard)
+                if (rp.LocationType == ePurlinLocationType.eVertical)
                 {
-                    if (rp.Alignment == ePurlinAlignment.eCentre)
+                    if (rp.Alignment == ePurlinAlignment.eMiddle)
                     {
                         // A centred standard ridge purlin sits on the ridge line at the crease
                         // end, offset by half its width.
@@ -693,7 +693,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 Crease lastCrease = LastCrease;
 				TemplatePurlin rp = RidgePurlin;
                 double pitchRad = lastCrease.Pitch;
-                if (rp.LocationType == ePurlinLocationType.eStandard)
+                if (rp.LocationType == ePurlinLocationType.eVertical)
                 {
                     return lastCrease.GetHeightAboutWall();
                 }
@@ -803,7 +803,7 @@ namespace Brivelin.AECPlus.BatiRoof
 				// These getters never return null; they create a part with no parent crease when
 				// none exists.
 				if (mEdge == null)
-					mEdge = new ProjectionEdge(null);
+					mEdge = new ProjectionEdge((Crease)null);
 				return mEdge;
 			}
 			set{mEdge = value;}

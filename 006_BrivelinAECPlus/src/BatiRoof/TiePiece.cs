@@ -457,7 +457,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                         if (mLocation == eTiePieceLocation.eBetween)
                         {
-                            if (parentPurlin.LocationType == ePurlinLocationType.eAbsoluteLocation) // Absolut position
+                            if (parentPurlin.LocationType == ePurlinLocationType.eVertical) // Absolut position
                             {
                                 // An absolutely placed purlin gives a vertical boundary at its
                                 // inner face. The offset is then zero because the face already
@@ -470,7 +470,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                             if (oppositePurlinIndex != -1)
                             {
-                                if (oppositePurlin.LocationType == ePurlinLocationType.eAbsoluteLocation) // Absolut position
+                                if (oppositePurlin.LocationType == ePurlinLocationType.eVertical) // Absolut position
                                 {
                                     lineOpposite = new Line2(ceilingWidth - oppositePurlin.GroundDist - oppositePurlin.Size.x, 0.0,
                                                           ceilingWidth - oppositePurlin.GroundDist - oppositePurlin.Size.x, 200.0);
@@ -814,7 +814,7 @@ namespace Brivelin.AECPlus.BatiRoof
 						break;
 					case eTiePieceType.eRidgeStraps:
 						purlin = mParentCrease.ParentSection.RidgePurlin;
-						if(purlin.LocationType == ePurlinLocationType.ePlumbDist)
+						if(purlin.LocationType == ePurlinLocationType.eRotatedLocal)
 						{
 							// Ridge purlin placed by plumb distance: the strap is hung from the
 							// crease's top cut point. Its top edge sits mRidgeOffset below it.
@@ -829,7 +829,7 @@ namespace Brivelin.AECPlus.BatiRoof
 					double ss, width, top, mid;
 
 					// Plumb purlins
-					if(purlin.LocationType == ePurlinLocationType.ePlumbDist)
+					if(purlin.LocationType == ePurlinLocationType.eRotatedLocal)
 					{
 						// A plumb purlin is tilted with the roof pitch, so its vertical extent is
 						// Size.y * sin(pitch), and its lower edge drops by Size.x * sin(pitch).

@@ -22,8 +22,7 @@ namespace Brivelin.AECPlus.BatiRoof
 		{
 			this.writer = writer;
             this.InitExport(roof);
-            // Run is shown without parameters, while this call passes the roof's document.
-            this.Run(roof.Document);
+            this.Run();
 		}
 
         /// <summary>
@@ -119,7 +118,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			}
 			catch (Exception ex)
 			{
-				this.Log( ex.StackTrace, LoggingType.Debug );
+				Logging.Log(this, ex.StackTrace, LoggingType.Debug);
 			}            
         }
         

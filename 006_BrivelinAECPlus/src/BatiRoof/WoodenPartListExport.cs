@@ -46,7 +46,7 @@ namespace Brivelin.AECPlus.BatiRoof
             genericExportList = list;
             // In default mode a target file must be chosen; if that is cancelled, NoMatchingData
             // is returned as well.
-            if (exportMode == ExportMode.Default && !this.GetExportFile())
+            if (exportMode == ExportMode.Printer && !this.GetExportFile())
 			{
                 return ExportError.NoData;
 			}

@@ -262,7 +262,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             {
                                 AECNcNodeElement nodeEntity = node.Tag as AECNcNodeElement;
                                 if (nodeEntity != null)
-                                    nodeEntity.Bough.Attributes.Add(new NcAttribute("WPosition", beam.position.ToString()));
+                                    nodeEntity.Bough.Attributes.Add(new NcAttribute("WPosition", beam.position.ToString(), false));
                             }
 
                             endPosNr++;

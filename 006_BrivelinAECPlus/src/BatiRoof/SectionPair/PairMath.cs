@@ -103,6 +103,16 @@ namespace Brivelin.AECPlus.BatiRoof.SectionPair
 		}
 
 		/// <summary>
+		/// The outline of a drill hole of the given diameter, centred on the origin.
+		/// </summary>
+		public static Poly2List CreateDrillCircle(double diameter)
+		{
+			Poly2List polys = new Poly2List();
+			polys.Add(new Circle2(new Vector2(0, 0), diameter * 0.5).Discretize());
+			return polys;
+		}
+
+		/// <summary>
 		/// Builds the sketch coordinates for the drilling shape.
 		/// </summary>
 		public static Poly2 CreateDrillSideView (double length, double angle)
@@ -234,12 +244,12 @@ namespace Brivelin.AECPlus.BatiRoof.SectionPair
 			}
 			else 
 			{
-				// Mirroring swaps the side, so Inside and Outside are swapped to keep the
-				// dimension on the same visual side.
-				if(move == MoveDirection.Inside)
-					move = MoveDirection.Outside;
+				// Mirroring swaps the side, so inside (Right, towards the ridge) and outside
+				// (Left) are swapped to keep the dimension on the same visual side.
+				if(move == MoveDirection.Right)
+					move = MoveDirection.Left;
 				else
-					move = MoveDirection.Inside;
+					move = MoveDirection.Right;
 
 				measureLine = new Line2(new Vector2(measurePoint.x+distance, 0.0), new Vector2(measurePoint.x+distance, measurePoint.y));
 				measure = new SketchMeasureHeight(sketch, measureLine, move);

@@ -625,7 +625,7 @@ namespace Brivelin.AECPlus.BatiRoof.SectionPair
 
             if (section.Edge.CreateProjectionEdge)
             {
-                if (section.InferiorPurlin.LocationType == ePurlinLocationType.Skewed)
+                if (section.InferiorPurlin.LocationType == ePurlinLocationType.eRotatedLocal)
                 {
                     Poly2 edgePoly = new Poly2();
                     Poly2 boltPoly1 = new Poly2();
@@ -910,13 +910,13 @@ namespace Brivelin.AECPlus.BatiRoof.SectionPair
             switch (purType)
             {
                 // Horizontal purlin: a rectangle jambDist wide and SuppHeight tall.
-                case ePurlinLocationType.Horizontal:
+                case ePurlinLocationType.eVertical:
                     int need1 = poly.Points.Add(new Vector2(0, 0));
                     int need2 = poly.Points.Add(new Vector2(0, inferiorPurlinSupp));
                     int need3 = poly.Points.Add(new Vector2(jambDist, inferiorPurlinSupp));
                     int need4 = poly.Points.Add(new Vector2(jambDist, 0));
                     break;
-                case ePurlinLocationType.Skewed:
+                case ePurlinLocationType.eRotatedLocal:
                     double secondRad = angleX;
 
                     // Skewed purlin: the wall top follows two lines through (GroundDist,

@@ -50,7 +50,9 @@ namespace Brivelin.CyAEC.Elements.Roof
 		eOldLayoutComType3 =	12,
 		eOldLayoutComType4 = 13,
 		eOldLayoutComType5 = 14,
-		eNothing = eNoCut
+		eNothing = eNoCut,
+		// name of another version (006's Crease: the cut at the user's cut angle)
+		eNormalToCrease = 15
 	}
 	#endregion  Enumeration eRafterCutType
 	//---------------------------------------------------------------------

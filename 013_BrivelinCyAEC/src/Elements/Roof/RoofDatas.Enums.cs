@@ -116,7 +116,10 @@ namespace Brivelin.CyAEC.Elements.Roof
   public enum eRafterRidgeType
   {
     eVertial = 0,
-    eLapJoint
+    eLapJoint,
+    // names of another version (006's Crease and EavesCap)
+    eNeighbour,
+    eNone
   }
 
   /// <summary>
@@ -135,7 +138,11 @@ namespace Brivelin.CyAEC.Elements.Roof
     /// </summary>
     eNothing = 0,
     eTopSide,
-    eDoubleSide
+    eDoubleSide,
+    // names of another version (006's section pair drawing)
+    InBarge,
+    OutBarge,
+    Middle
   }
   #endregion
 
@@ -204,7 +211,11 @@ namespace Brivelin.CyAEC.Elements.Roof
     WingTrapezoidal ,
     WingTriangle,
     Shed,
-    NotUsed
+    NotUsed,
+    // names of another version (006's Crease, Section, SectionPairCalculator)
+    eTopAligned,
+    Hipp,
+    Dormer
   } 
   #endregion
 
