@@ -51,9 +51,11 @@ namespace Brivelin.CyAEC.Elements.Roof
 		eOldLayoutComType4 = 13,
 		eOldLayoutComType5 = 14,
 		eNothing = eNoCut,
+		// name of another version (006's Crease: the cut at the user's cut angle)
+		eNormalToCrease = 15,
 		// names of another version (006's timber structure)
-		DoubleRoofCut = 15,
-		Crease = 16
+		DoubleRoofCut = 16,
+		Crease = 17
 	}
 	#endregion  Enumeration eRafterCutType
 	//---------------------------------------------------------------------

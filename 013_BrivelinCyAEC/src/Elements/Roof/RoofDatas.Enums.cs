@@ -123,6 +123,9 @@ namespace Brivelin.CyAEC.Elements.Roof
   {
     eVertial = 0,
     eLapJoint,
+    // names of another version (006's Crease and EavesCap)
+    eNeighbour,
+    eNone,
     // names of another version 006 uses
     eRidge,
     eRafter,
@@ -147,7 +150,11 @@ namespace Brivelin.CyAEC.Elements.Roof
     /// </summary>
     eNothing = 0,
     eTopSide,
-    eDoubleSide
+    eDoubleSide,
+    // names of another version (006's section pair drawing)
+    InBarge,
+    OutBarge,
+    Middle
   }
   #endregion
 
@@ -219,6 +226,10 @@ namespace Brivelin.CyAEC.Elements.Roof
     WingTriangle,
     Shed,
     NotUsed,
+    // names of another version (006's Crease, Section, SectionPairCalculator)
+    eTopAligned,
+    Hipp,
+    Dormer,
     // name of another version (006's timber structure: a crease without purlin axes)
     lsarei_norm
   } 
