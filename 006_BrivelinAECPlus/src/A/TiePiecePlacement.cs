@@ -19,6 +19,8 @@ namespace A
         public BeamTiePiece Beam = null;
         public bool FirstFlag = false;
         public bool SecondFlag = false;
+        // the existing tie it was paired with stays free for the next axis (the roof shape's insert)
+        public bool ReserveExistTiepiece = false;
 
         public TiePiecePlacement(TiePiece tiePiece, PlanePN firstPlane, PlanePN secondPlane)
         {

@@ -238,7 +238,7 @@ namespace Brivelin.AECPlus.BatiRoof
 		        /* find all tiepieces */
                 BaseObjectCollList TiePieceList = hz.FindChildren(typeof(BeamTiePiece), true);
 		        /* for each tiepiece, compare with each purlins -> place CNC if needed*/
-                BaseObjectCollList purlinImplied = new BaseObjectCollList();
+                RayXYZArray purlinImplied = new RayXYZArray();
 		        IIBaseObjectEnumerator enumTiePiece = TiePieceList.GetEnumerator();
 		        while(enumTiePiece.MoveNext())
 		        {
@@ -298,8 +298,8 @@ namespace Brivelin.AECPlus.BatiRoof
 
                 /* 2. find all MemberPurlin -> and place BeamTiePiece into  List*/
                 BaseObjectCollList purlinList = hz.FindChildren(typeof(BeamPurlin), true);
-                kt(purlinList);
-                M(purlinList);
+                CreateCutJointsBetweenArringAndPurlin(purlinList);
+                CreateCutJointsOnRafterBoardEnds(purlinList);
                 GetPurlins1(purlinList);
 
                 // Every element gathered while placing joints is rebuilt once here.

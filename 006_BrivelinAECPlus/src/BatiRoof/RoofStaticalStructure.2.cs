@@ -4,6 +4,7 @@ using GarmeZo;
 using Brivelin.CyAEC.Elements.Roof;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
+using Brivelin.CyMath.Geo2D;
 using Brivelin.CyNcStruct;
 using Brivelin.CyNcStruct.CAM;
 using Brivelin.CyNcStruct.Lib3D;
@@ -285,7 +286,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 bool flag2 = this.TrimAtIntersections(rayXYZArray);
                 foreach (BaseRoofCrease baseRoofCrease in this.hz.FindChildren(typeof(BaseRoofCrease), true))
                 {
-                    baseRoofCrease.YL();
+                    baseRoofCrease.CreateOrUdatePurlins();
                 }
                 // Purlins are clipped before any saws, so joint and edge cuts work on trimmed
                 // rays.

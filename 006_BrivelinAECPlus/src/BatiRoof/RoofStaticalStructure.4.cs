@@ -572,7 +572,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     TemplatePurlin candidate = (TemplatePurlin)purlinEnumerator.Current;
                     double candidateHeight = candidate.SuppHeight;
-                    Vector3 candidateSize = candidate.Size;
+                    Vector2 candidateSize = candidate.Size;
                     double candidateWidth = candidateSize.y;
                     // The first purlin whose support height matches the tie piece within 0.001 is
                     // used. Without a match, plane is left unchanged.

@@ -32,22 +32,22 @@ namespace Brivelin.AECPlus.BatiRoof
             trimmerAxList = new RayXYZArray();
             try
             {
-                foreach (RoofBaseHull roofBaseHull in this.GetRoofBaseHulls())
+                foreach (A.CL roofBaseHull in this.ko())
                 {
-                    HullPolyline hullPoly = roofBaseHull.GetHullPoly();
+                    A.UL hullPoly = roofBaseHull.M();
                     if (hullPoly == null)
                     {
                         continue;
                     }
                     if (baseSection != null)
                     {
-                        if (!(roofBaseHull is MirrorRoofHull))
+                        if (!(roofBaseHull is A.ParallelSectionUnion))
                         {
                             continue;
                         }
-                        MirrorRoofHull mirrorRoofHull = roofBaseHull as MirrorRoofHull;
+                        A.ParallelSectionUnion mirrorRoofHull = roofBaseHull as A.ParallelSectionUnion;
                         bool flag = false;
-                        foreach (BaseRoofSection baseRoofSection in mirrorRoofHull.RoofSections)
+                        foreach (BaseRoofSection baseRoofSection in mirrorRoofHull.ParallelSections)
                         {
                             if (baseRoofSection != null && baseRoofSection.Equals(baseSection))
                             {
@@ -55,22 +55,22 @@ namespace Brivelin.AECPlus.BatiRoof
                                 break;
                             }
                         }
-                        if (!mirrorRoofHull.SourceSection.Equals(baseSection) && !mirrorRoofHull.MirrorSection.Equals(baseSection) && !flag)
+                        if (!mirrorRoofHull.gx.Equals(baseSection) && !mirrorRoofHull.gy.Equals(baseSection) && !flag)
                         {
                             continue;
                         }
                     }
                     RayXYZArray rayXYZArray = new RayXYZArray();
-                    foreach (RoofCrease roofCrease in hullPoly)
+                    foreach (A.QL region in hullPoly)
                     {
-                        foreach (TiePiece tiePiece in roofCrease.GetTiePieces())
+                        foreach (TiePiece tiePiece in this.GetTiePieces(region))
                         {
-                            this.TiePiecesCreateAxisArray(roofCrease, tiePiece, ref rayXYZArray);
+                            this.AddTiePieceAxis(region, tiePiece, ref rayXYZArray);
                         }
                     }
                     // Runs before the hull's tie axes are appended, since it receives them by ref
                     // and may change them while deriving the trimmer axes.
-                    this.TiePiecesCreateTrimmerAxisArray(roofBaseHull, ref rayXYZArray, ref trimmerAxList);
+                    this.ClipTiePieceAxes(roofBaseHull, ref rayXYZArray, ref trimmerAxList);
                     if (rayXYZArray.Count > 0)
                     {
                         tiePieceAxList.AddRange(rayXYZArray);
@@ -94,26 +94,26 @@ namespace Brivelin.AECPlus.BatiRoof
         {
             try
             {
-                TiePiecePool tiePiecePool = axis.Tag as TiePiecePool;
+                A.TiePiecePlacement tiePiecePool = axis.Tag as A.TiePiecePlacement;
                 if (tiePiecePool == null)
                 {
                     return null;
                 }
                 Matrix34 mat = Matrix34.FromTwoPoints(axis.Org, axis.End);
-                NcNode ncNode = new NcTree().Root.CreateBeamNode(true, ResourceHelper.GetString(ResourceConstString.InstantBeam), mat,eAxisPosture.eXPos, axis.Dir.Length, tiePiecePool.TiePiecProp.Width, tiePiecePool.TiePiecProp.Height, 0);
+                NcNode ncNode = new NcTree().Root.CreateBeamNode(true, ResourceHelper.GetString(ResourceConstString.InstantBeam), mat,eAxisPosture.eXPos, axis.Dir.Length, tiePiecePool.TiePiece.Width, tiePiecePool.TiePiece.Height, 0);
                 if (ncNode != null)
                 {
                     // Type 10010 marks tie-piece beam nodes; the tag keeps the axis so the pool
                     // and joints can be reached from the node.
                     ncNode.Typ = 10010;
                     ncNode.Tag = axis;
-                    if (tiePiecePool.CutJoints.Bottom != null)
+                    if (tiePiecePool.Planes.L != null)
                     {
-                        NcNode ncNode2 = CncSaws.CNC_PlaceSaw(ncNode, axis.Org, tiePiecePool.CutJoints.Bottom, null, 0.0, false);
+                        NcNode ncNode2 = CncSaws.CNC_PlaceSaw(ncNode, axis.Org, tiePiecePool.Planes.L, null, 0.0, false);
                     }
-                    if (tiePiecePool.CutJoints.Top != null)
+                    if (tiePiecePool.Planes.M != null)
                     {
-                        NcNode ncNode3 = CncSaws.CNC_PlaceSaw(ncNode, axis.End, tiePiecePool.CutJoints.Top, null, 0.0, false);
+                        NcNode ncNode3 = CncSaws.CNC_PlaceSaw(ncNode, axis.End, tiePiecePool.Planes.M, null, 0.0, false);
                     }
                 }
                 return ncNode;
@@ -260,10 +260,10 @@ namespace Brivelin.AECPlus.BatiRoof
                             if (rayXYZ2 != null)
                             {
                                 rayXYZArray.Add(rayXYZ);
-                                TiePiecePool tiePiecePool = rayXYZ.Tag as TiePiecePool;
+                                A.TiePiecePlacement tiePiecePool = rayXYZ.Tag as A.TiePiecePlacement;
                                 if (tiePiecePool != null)
                                 {
-                                    tiePiecePool.TiebeamOnSite = (rayXYZ2.Tag as BeamTiePiece);
+                                    tiePiecePool.Beam = (rayXYZ2.Tag as BeamTiePiece);
                                     // When the pool does not reserve its existing tie, the matched
                                     // ray is taken out, so a later axis cannot pair with the same
                                     // tie.
@@ -304,8 +304,8 @@ namespace Brivelin.AECPlus.BatiRoof
                     {
                         // The pool is not null here, because TiePieceGetNcNode returns null when
                         // the tag is not a TiePiecePool.
-                        TiePiecePool tiePiecePool2 = rayXYZ4.Tag as TiePiecePool;
-                        BeamTiePiece tiebeamOnSite = tiePiecePool2.TiebeamOnSite;
+                        A.TiePiecePlacement tiePiecePool2 = rayXYZ4.Tag as A.TiePiecePlacement;
+                        BeamTiePiece tiebeamOnSite = tiePiecePool2.Beam;
                         if (tiebeamOnSite != null && !baseObjectCollList3.Contains(tiebeamOnSite))
                         {
                             int num3 = baseObjectCollList3.Add(tiebeamOnSite);
@@ -337,23 +337,23 @@ namespace Brivelin.AECPlus.BatiRoof
                             // The owning crease is found through the saw cut's XLinesJoin, bottom
                             // first, then top. If Bottom is null this line throws and the whole
                             // insert returns null.
-                            XLinesJoin xlinesJoin = tiePiecePool2.CutJoints.Bottom.Tag as XLinesJoin;
+                            A.RafterPlacement xlinesJoin = tiePiecePool2.Planes.L.Tag as A.RafterPlacement;
                             if (xlinesJoin == null)
                             {
-                                xlinesJoin = (tiePiecePool2.CutJoints.Top.Tag as XLinesJoin);
+                                xlinesJoin = (tiePiecePool2.Planes.M.Tag as A.RafterPlacement);
                             }
                             if (xlinesJoin != null)
                             {
-                                BaseRoofSurface baseRoofSurface = xlinesJoin.OwnerElement.FindParent(typeof(BaseRoofSurface)) as BaseRoofSurface;
+                                BaseRoofSurface baseRoofSurface = xlinesJoin.Rafter.FindParent(typeof(BaseRoofSurface)) as BaseRoofSurface;
                                 if (baseRoofSurface != null)
                                 {
-                                    Crease data2 = xlinesJoin.RoofCrease.CreaseProperties.Data;
+                                    Crease data2 = xlinesJoin.Crease.CreaseProperties.Data;
                                     if (data2 != null)
                                     {
                                         // Stores the tie's index within the crease's tie list as
                                         // an attribute on the node; TiePieceCreateAxis reads it
                                         // back to rebuild the axis height.
-                                        int num4 = data2.TiePieces.IndexOf(tiePiecePool2.TiePiecProp);
+                                        int num4 = data2.TiePieces.IndexOf(tiePiecePool2.TiePiece);
                                         if (num4 >= 0)
                                         {
                                             NcAttribute ncAttribute = ncNode.Attributes.Set(new NcAttribute(ResourceConstString.SecondPropHeight, num4.ToString(), false));
@@ -428,10 +428,10 @@ namespace Brivelin.AECPlus.BatiRoof
                     RayXYZArray rayXYZArray = new RayXYZArray();
                     foreach (RayXYZ rayXYZ in trimmerAxArray.Rays)
                     {
-                        TrimmerAxisInfo trimmerAxisInfo = rayXYZ.Tag as TrimmerAxisInfo;
+                        A.TrimmerPlacement trimmerAxisInfo = rayXYZ.Tag as A.TrimmerPlacement;
                         if (trimmerAxisInfo != null)
                         {
-                            if (trimmerAxisInfo.RoofCrease.Equals(roofCrease))
+                            if (trimmerAxisInfo.Crease.Equals(roofCrease))
                             {
                                 rayXYZArray.Add(rayXYZ);
                             }

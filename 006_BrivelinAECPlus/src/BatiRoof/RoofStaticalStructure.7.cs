@@ -194,9 +194,9 @@ namespace Brivelin.AECPlus.BatiRoof
 
 
 
-                    if (rfcr1.GetRafterHeadPlaneDirs(ref s_raz, ref e_raz, ref e_razh))
+                    if (rfcr1.GetRafterHeadPlaneDirs(out s_raz, out e_raz, out e_razh))
                     {
-                        if (rfcr2.GetRafterHeadPlaneDirs(ref s_nbaz, ref e_nbaz, ref e_nbazh))
+                        if (rfcr2.GetRafterHeadPlaneDirs(out s_nbaz, out e_nbaz, out e_nbazh))
                         {
                             RayXYZ wray = new RayXYZ(false, vorg, vend - vorg);
 

@@ -443,7 +443,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     // A new joint takes the properties for the reference's beam type together with
                     // the referenced node.
-                    AECPlus.Elements.Beams.BaseNcBeamProperties beamProperties = new AECPlus.Elements.Beams.BaseNcBeamProperties(AECPlus.Elements.Beams.BeamTrimmerJoint.GetBeamProperties(paElement, pGaubenRefVerweiss.mpBeamType), pGaubenRefVerweiss.mpNcComponent);
+                    AECPlus.Elements.Beams.BaseNcBeamProperties beamProperties = new AECPlus.Elements.Beams.BaseNcBeamProperties(AECPlus.Elements.Beams.BeamTrimmerJoint.GetDefaultProperties(paElement, pGaubenRefVerweiss.mpBeamType), pGaubenRefVerweiss.mpNcComponent);
                     AECPlus.Elements.Beams.BeamTrimmerJoint pBeam = new AECPlus.Elements.Beams.BeamTrimmerJoint(paElement.Document, beamProperties);
 
                     pBeam.Document = paElement.Document;
@@ -481,7 +481,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 }
                 else
                 {
-                    AECPlus.Elements.Beams.BaseNcBeamProperties beamProperties = new AECPlus.Elements.Beams.BaseNcBeamProperties(AECPlus.Elements.Beams.BeamTrimmerJoint.GetBeamProperties(paElement, pGaubenRefVerweiss.mpBeamType), pGaubenRefVerweiss.mpNcComponent);
+                    AECPlus.Elements.Beams.BaseNcBeamProperties beamProperties = new AECPlus.Elements.Beams.BaseNcBeamProperties(AECPlus.Elements.Beams.BeamTrimmerJoint.GetDefaultProperties(paElement, pGaubenRefVerweiss.mpBeamType), pGaubenRefVerweiss.mpNcComponent);
                     AECPlus.Elements.Beams.BeamTrimmerJoint pBeam = new AECPlus.Elements.Beams.BeamTrimmerJoint(paElement.Document, beamProperties);
 
                     pBeam.Document = paElement.Document;
@@ -592,7 +592,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                 foreach (AECPlus.Elements.Beams.BeamTrimmerJoint pBeam in pCollBeams)
                 {
-                    if (pBeam.HasReferenceToReplacement(pElement as Brivelin.CyAEC.Elements.IAECElement))
+                    if (pBeam.HasReferenceToReplacement(pElement))
                     {
                         Brivelin.CyNcStruct.NcAttribute ncBoardPptRef = pBeam.Bough.Attributes.Find(A.SL.L(216970));
                         Brivelin.CyNcStruct.NcAttribute ncLevelAttrRef = pBoardNodeLevel.Attributes.Find(A.SL.L(216970));

@@ -51,7 +51,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                     wAECElement = wHoleTag.Element;
 
-                    foreach (BaseObject item in wHoleTag.Element.Properties)
+                    foreach (BaseProperties item in wHoleTag.Element.Properties)
                     {
                         TimberReplacementProperties wItemReplacement = item as TimberReplacementProperties;
 

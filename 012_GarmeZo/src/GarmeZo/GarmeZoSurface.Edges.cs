@@ -142,6 +142,33 @@ namespace GarmeZo
       return (FindEdge(edge, true, typ, point, accuracy));
     }
 
+    /// <summary>
+    /// The edge whose segment holds the point (within accuracy) and which does not run along
+    /// dir: the edge a line in direction dir ends on there.
+    /// </summary>
+    public GarmeZoEdge FindEdge(Vector3 point, Vector3 dir, double accuracy)
+    {
+      if (point == null)
+        return (null);
+      foreach (Vector3 p in this.Points)
+      {
+        GarmeZoEdge edge = p as GarmeZoEdge;
+        if ((edge == null) || (edge.P2 == null))
+          continue;
+        Vector3 along = edge.P2 - edge;
+        double length2 = Vector3.DotProduct(along, along);
+        if (length2 < 1e-12)
+          continue;
+        if ((dir != null) && (dir.Length > 1e-12) && (Vector3.CrossProduct(Vector3.Normalize(along), Vector3.Normalize(dir)).Length < 1e-6))
+          continue;
+        double length = System.Math.Sqrt(length2);
+        double t = Vector3.DotProduct(point - edge, along) / length2;
+        if ((t * length >= -accuracy) && ((t - 1.0) * length <= accuracy) && ((edge + along * t).GetDistanceTo(point) <= accuracy))
+          return (edge);
+      }
+      return (null);
+    }
+
     private GarmeZoEdge FindEdge(GarmeZoEdge other, bool byType, int typ, Vector3 point, double accuracy)
     {
       if (point == null)

@@ -378,7 +378,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                             RayXYZArray hitPosAll = new RayXYZArray();
                             // Each hit ray carries the data for one trimmer. The call also fills
                             // the list of hit positions that the jack rafters below use.
-                            foreach (RayXYZ ray in rss.L(rafterCrease, bl, anh, hitPosAll).Rays)
+                            foreach (RayXYZ ray in rss.CollectUnmatchedRafters(rafterCrease, bl, anh, hitPosAll).Rays)
                             {
                                 RafterPlacement il = ray.Tag as RafterPlacement;
                                 BaseNcBeamProperties trimmerProps = new BaseNcBeamProperties(il.Rafter.BeamProperties, il.Node);

@@ -439,7 +439,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                         // This computes new rafter rays from the existing rafters and the new
                         // beams. It also fills rayIntersectArray with the joint positions, which
                         // become trimmer joints below.
-                        var rayResult = staticalStructure.L( bCrease, clist, acList, rayIntersectArray );
+                        var rayResult = staticalStructure.CollectUnmatchedRafters( bCrease, clist, acList, rayIntersectArray );
                         foreach ( RayXYZ ray in rayResult.Rays )
                         {
                             RafterPlacement rafterTag = ray.Tag as RafterPlacement;

@@ -1170,7 +1170,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             {
                 if (rayAxis.Tag != null)
                 {
-                    RayXYZ ray = rs.FindCutRayWithRoofArea(rayAxis, axisList, dTol);
+                    RayXYZ ray = rs.FindCollinearRay(rayAxis, axisList, dTol);
                     if (ray != null && ray.Tag != null)
                     {
                         if (RayXYZ.LineAboutLine(ray, rayAxis, dTol))

@@ -2664,7 +2664,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
         private void     InsertTiePieces( RoofStaticalStructure stat)                
         {
-            BaseObjectCollList attacheList     = RoofStaticalStructure.FindAttachedElements( this, null);
+            BaseObjectCollList attacheList     = RoofStaticalStructure.GetAECBeamTiePieceCollByConditon( this, null);
 
             if ( attacheList.Count > 0)
             {
@@ -3303,7 +3303,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
                         if ( convertRafters)
                         {
-                            roofStat.CreateNcJoints();
+                            roofStat.GenerateAngleAndValley();
                             roofStat.CalculateAll( null);
                             foreach ( BaseRoofCrease baseCrease in roofShape.FindChildren( typeof ( BaseRoofCrease), true))
                             {
