@@ -53,6 +53,15 @@ namespace Brivelin.CyNcStruct
         #endregion
 
         /// <summary>
+        /// Objekttypen einer anderen Version, die 006 liest: Polyline ist der Markierungsknoten
+        /// (Typ 600), dessen Solids SolidLine-Linienzüge sind.
+        /// </summary>
+        public enum etBaseType
+        {
+            Polyline = 600
+        }
+
+        /// <summary>
         /// Erstellen eines Objektes mit Bezug zum Knoten bzw. Baum.
         /// ACHTUNG! Niemals direkt benutzen. 
         /// nur bei Ableitungen von dieser Klasse (z.B. NcNode, Solid) im Ctor angeben.

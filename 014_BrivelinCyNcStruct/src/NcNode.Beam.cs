@@ -64,6 +64,15 @@ namespace Brivelin.CyNcStruct
         }
 
         /// <summary>
+        /// Balken längs der Achse axis, um rotX (Bogenmaß) um seine Achse gedreht.
+        /// </summary>
+        public NcNode CreateBeamNode(bool withBeams, string name, RayXYZ axis, eAxisPosture posture, double width, double height, double rotX, int matID)
+        {
+            if (axis == null) return null;
+            return CreateBeamNode(withBeams, name, axis.Org, axis.End, posture, width, height, rotX, matID);
+        }
+
+        /// <summary>
         /// Balken der Länge length längs der x-Achse von matrix unter diesem Knoten.
         /// </summary>
         public NcNode CreateBeamNode(bool withBeams, string name, Matrix34 matrix, eAxisPosture posture, double length, double width, double height, int matID)
@@ -105,6 +114,31 @@ namespace Brivelin.CyNcStruct
             Vector3List local = new Vector3List();
             foreach (Vector3 p in points) local.Add(toLocal.MultPoint(p));
             return CreateSweptBeam(name, matrix, local, cross, null, matID);
+        }
+
+        /// <summary>
+        /// Balken mit dem Rechteckquerschnitt width x height, nach posture an die Bahn gesetzt (wie
+        /// der Quader der geraden Balken), längs der Bahn points (Welt) im System matrix.
+        /// </summary>
+        public NcNode CreateBeamNode(bool withBeams, string name, Matrix34 matrix, double length, Vector3List points, eAxisPosture posture, double width, double height, int matID, bool endLogicalNode)
+        {
+            double oy = 0.0, oz = 0.0;
+            switch (posture)
+            {
+                case eAxisPosture.eYPos: oz = -0.5 * height; break;
+                case eAxisPosture.eYNeg:
+                case eAxisPosture.XL: oz = 0.5 * height; break;
+                case eAxisPosture.eZPos: oy = 0.5 * width; oz = -0.5 * height; break;
+                case eAxisPosture.eZNeg: oy = -0.5 * width; oz = -0.5 * height; break;
+                case eAxisPosture.WYPosUpBinde: oy = 0.5 * width; oz = 0.5 * height; break;
+                case eAxisPosture.WYNegUpBinde: oy = -0.5 * width; oz = 0.5 * height; break;
+            }
+            Poly2 cross = new Poly2();
+            cross.Points.Add(new Vector2(oy - 0.5 * width, oz - 0.5 * height));
+            cross.Points.Add(new Vector2(oy + 0.5 * width, oz - 0.5 * height));
+            cross.Points.Add(new Vector2(oy + 0.5 * width, oz + 0.5 * height));
+            cross.Points.Add(new Vector2(oy - 0.5 * width, oz + 0.5 * height));
+            return CreateBeamNode(withBeams, name, matrix, length, points, cross, matID);
         }
 
         /// <summary>

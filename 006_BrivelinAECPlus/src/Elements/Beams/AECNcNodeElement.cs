@@ -452,7 +452,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 					Vector2 pickPoint2D = new Vector2();
 					int pickedPrimitiveIndex = -1;
 					Vector3 axis = Vector3.Normalize(ray.direction);
-					if (visu.GetRayIntersection(ray, out pickedSceneNode, pickPoint, pickedFaceNormal, pickPoint2D, out pickedPrimitiveIndex))
+					if (visu.GetRayIntersection(ray, ref pickedSceneNode, pickPoint, pickedFaceNormal, pickPoint2D, out pickedPrimitiveIndex))
 					{
 						// A hit only counts strictly inside the segment, with a tolerance of
 						// 0.00001 at both ends, so touching the end points is not a piercing.

@@ -110,7 +110,7 @@ namespace Brivelin.AECPlus.Elements.Beams
         {
             this.ClearSolidGeometry();
 
-            using (IIBaseObjectEnumerator e = this.TrimProps.ObjectsBuffer.GetEnumerator())
+            IIBaseObjectEnumerator e = this.TrimProps.ObjectsBuffer.GetEnumerator();
             {
                 while (e.MoveNext())
                 {

@@ -43,14 +43,14 @@ namespace Brivelin.AECPlus.Elements.Beams
             NcTree tree = new NcTree();
 
             Bough = tree.Root.CreateBeamNode(
-             isSurface: true,
+             withBeams: true,
              name: @"",
              matrix: new Matrix34(),
-             axisPosture: eAxisPosture.axpU,
+             posture: eAxisPosture.axpU,
              length: 1.0,
              width: 0.1,
              height: 0.2,
-             ncjType: 1
+             matID: 1
              );
 
             if (createDefaultMaterials)

@@ -62,7 +62,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             NcTree tree = new NcTree();
             // Width and height come from the properties; the axis runs along local Z with the
             // given length.
-            this.Bough = tree.Root.CreateBeamNode(true, properties.Name, globalMatrix, eAxisPosture.aPostureZtoZ, axisLen, properties.Width, properties.Height, 1.0);
+            this.Bough = tree.Root.CreateBeamNode(true, properties.Name, globalMatrix, eAxisPosture.aPostureZtoZ, axisLen, properties.Width, properties.Height, 1);
             this.Bough.Typ = 10008;
         }
 

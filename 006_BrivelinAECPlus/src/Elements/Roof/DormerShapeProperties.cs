@@ -235,7 +235,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 				aRoof.ConstructSolidGeometryEx(false, false);
 
 
-				using (ISolidEnumerator L_enum = (aRoof as BConstructionalElement).Solids.GetEnumerator())
+				ISolidEnumerator L_enum = (aRoof as BConstructionalElement).Solids.GetEnumerator();
 				{
 					while (L_enum.MoveNext())
 					{
