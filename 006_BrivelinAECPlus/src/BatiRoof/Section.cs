@@ -679,6 +679,22 @@ namespace Brivelin.AECPlus.BatiRoof
 			mBaseObjectReference = source.mBaseObjectReference;
         }
 
+        /// <summary>
+        /// Points the section's parts at its creases again after the creases were calculated: the
+        /// projection edge at the first crease, the ridge straps at the last, the eaves cap at
+        /// this section. A section without creases is left as it is.
+        /// </summary>
+        public void UpdateCreaseReferences()
+        {
+            if (roofCreases.Count == 0)
+                return;
+            Edge.ParentCrease = roofCreases[0] as Crease;
+            RidgeStraps.ParentCrease = LastCrease;
+            EavesCapCrease.ParentSection = this;
+        }
+
+        internal void YL() { UpdateCreaseReferences(); }
+
         public override void CopyValuesTo(RoofSection destination)
         {
             Section target = destination as Section;
