@@ -52,7 +52,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 		eOldLayoutComType5 = 14,
 		eNothing = eNoCut,
 		// name of another version (006's Crease: the cut at the user's cut angle)
-		eNormalToCrease = 15
+		eNormalToCrease = 15,
+		// names of another version (006's timber structure)
+		DoubleRoofCut = 16,
+		Crease = 17
 	}
 	#endregion  Enumeration eRafterCutType
 	//---------------------------------------------------------------------

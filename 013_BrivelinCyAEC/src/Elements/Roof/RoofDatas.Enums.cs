@@ -35,7 +35,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// <summary> The living surface colour </summary>
 		LivingSurface,	
 		/// <summary> the outside surface colour </summary>
-		OuterSurface
+		OuterSurface,
+		// names of another version 006 uses
+		GypsumBoard = InternalCladding,
+		Unknown
 	};
 	#endregion
 
@@ -56,7 +59,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// <summary>HipValleyRafter</summary>
 		HipValleyRafter = 5,
 		/// <summary> CollarBoard </summary>
-		CollarBoard = 6
+		CollarBoard = 6,
+		// names of another version 006 uses
+		ePurlin = CentrePurlin,
+		eTie = 7
 	};
 	#endregion
 
@@ -119,7 +125,13 @@ namespace Brivelin.CyAEC.Elements.Roof
     eLapJoint,
     // names of another version (006's Crease and EavesCap)
     eNeighbour,
-    eNone
+    eNone,
+    // names of another version 006 uses
+    eRidge,
+    eRafter,
+    // names of another version (006's timber structure)
+    Sloped,
+    Sticked
   }
 
   /// <summary>
@@ -183,7 +195,7 @@ namespace Brivelin.CyAEC.Elements.Roof
   /// <summary>
   /// eMiddle is 0 and the default. eFixPlumbDistance is 1.
   /// </summary>
-  public enum ePurlinAlignment { eMiddle = 0, eFixPlumbDistance };
+  public enum ePurlinAlignment { eMiddle = 0, eFixPlumbDistance, /* name of another version */ bu_Free = eFixPlumbDistance };
   #endregion
 
   #region Collar Beam Types
@@ -195,7 +207,9 @@ namespace Brivelin.CyAEC.Elements.Roof
     BothSides = 0,
     Central,
     Left,
-    Right
+    Right,
+    // name of another version 006 uses
+    eDuplicate = BothSides
   }
   #endregion
 
@@ -215,7 +229,9 @@ namespace Brivelin.CyAEC.Elements.Roof
     // names of another version (006's Crease, Section, SectionPairCalculator)
     eTopAligned,
     Hipp,
-    Dormer
+    Dormer,
+    // name of another version (006's timber structure: a crease without purlin axes)
+    lsarei_norm
   } 
   #endregion
 
@@ -234,7 +250,11 @@ namespace Brivelin.CyAEC.Elements.Roof
     onlyDormers,
 
     /// <summary>Nur die f√ºr alle Dachfl√§chen mit evtl. 2 Lochfenster</summary>
-    onlyRoofSurfaces 
+    onlyRoofSurfaces,
+
+    // names of another version 006 uses: the parent roof clipped without its dormers, a dormer's own void
+    ClippedParent = onlyRoofSurfaces,
+    Void = onlyDormers
   };
   #endregion
 
@@ -273,7 +293,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// <summary>
 		/// Implicit value 7, the last member.
 		/// </summary>
-		AboveCladding
+		AboveCladding,
+
+		/// <summary>name of another version 006 uses for the internal cladding layer</summary>
+		POLE_LYRCLAD = AboveInternalCladding
 	};
     #endregion
 
@@ -288,7 +311,9 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// </summary>
 		None,
 		HoleRoof,
-		OuterRoof
+		OuterRoof,
+		// name of another version 006 uses (the option that builds the soffit plates too)
+		OnlySoffit = HoleRoof
 	};
   #endregion
 
