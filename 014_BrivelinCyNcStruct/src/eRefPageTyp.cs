@@ -33,6 +33,9 @@ namespace Brivelin.CyNcStruct
         eFirstPlane = 19,
         // names of another version 006 uses: the page through the beam's axis
         RPT_VIEWER = eCenter,
-        beam = eCenter
+        beam = eCenter,
+        // Namen einer anderen Version (006, Dachtragwerk)
+        ePageVert = 20,
+        XZ = 21
     }
 }

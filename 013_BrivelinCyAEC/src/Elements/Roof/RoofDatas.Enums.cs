@@ -123,9 +123,15 @@ namespace Brivelin.CyAEC.Elements.Roof
   {
     eVertial = 0,
     eLapJoint,
+    // names of another version (006's Crease and EavesCap)
+    eNeighbour,
+    eNone,
     // names of another version 006 uses
     eRidge,
-    eRafter
+    eRafter,
+    // names of another version (006's timber structure)
+    Sloped,
+    Sticked
   }
 
   /// <summary>
@@ -144,7 +150,11 @@ namespace Brivelin.CyAEC.Elements.Roof
     /// </summary>
     eNothing = 0,
     eTopSide,
-    eDoubleSide
+    eDoubleSide,
+    // names of another version (006's section pair drawing)
+    InBarge,
+    OutBarge,
+    Middle
   }
   #endregion
 
@@ -185,7 +195,7 @@ namespace Brivelin.CyAEC.Elements.Roof
   /// <summary>
   /// eMiddle is 0 and the default. eFixPlumbDistance is 1.
   /// </summary>
-  public enum ePurlinAlignment { eMiddle = 0, eFixPlumbDistance };
+  public enum ePurlinAlignment { eMiddle = 0, eFixPlumbDistance, /* name of another version */ bu_Free = eFixPlumbDistance };
   #endregion
 
   #region Collar Beam Types
@@ -215,7 +225,13 @@ namespace Brivelin.CyAEC.Elements.Roof
     WingTrapezoidal ,
     WingTriangle,
     Shed,
-    NotUsed
+    NotUsed,
+    // names of another version (006's Crease, Section, SectionPairCalculator)
+    eTopAligned,
+    Hipp,
+    Dormer,
+    // name of another version (006's timber structure: a crease without purlin axes)
+    lsarei_norm
   } 
   #endregion
 
