@@ -21,6 +21,14 @@ namespace Brivelin.CyCore
         protected Type type;
         protected int subType;
 
+        /// <summary>
+        /// Subtypes of another version 006 reads: PropsGlobal is the type's own set, subtype 0.
+        /// </summary>
+        public enum ePropsType
+        {
+            PropsGlobal = 0
+        }
+
         public BaseProperties(Type baseObjectType, int subType)
         {
             this.type = baseObjectType;

@@ -463,7 +463,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                     {
                         double levelz = (masterCrease.FindParent(typeof(BaseRoofShape)) as BaseRoofShape).GetLevelZ();
 
-                        GarmeZoEdge edge = rSurface.RoofSurface.FindEdge(C1Surface.C1Plane.eLeft);
+                        GarmeZoEdge edge = rSurface.RoofSurface.FindEdge(GarmeZoEdgeInfo.S1S5);
                         Matrix34 masterMatrix = masterCrease.GetGlobalMatrix();
                         Matrix34 invert = Matrix34.Invert(masterMatrix);
                         Line3 line = new Line3(edge, edge.P2);

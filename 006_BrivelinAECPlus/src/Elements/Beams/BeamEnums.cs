@@ -96,3 +96,24 @@ public enum eTrimmerLocation
     top,
     bottom
 }
+
+/// <summary>
+/// Corner of a beam's cross section (x, y in the section), as the cross-section reference points
+/// of AECNcNodeElementProperties.GetCrosssectionCenterMovement number them.
+/// </summary>
+public enum enumNodeWaypointIndex
+{
+    minusX_minusY = 4
+}
+
+/// <summary>
+/// Node types a hip or valley beam sets on its node (timber range 10000 to 10199, beside the
+/// rafter's 10006 and the purlin's 10008) and reads on its clients.
+/// </summary>
+public enum eClientType
+{
+    Solid = 1,
+    Wire = 2,
+    HipBeam = 10003,
+    ValleyBeam = 10004
+}

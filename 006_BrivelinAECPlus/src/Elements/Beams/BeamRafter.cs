@@ -236,7 +236,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 double z0 = 0.0;
                 foreach (SolidObj soliObj in soliObjs) 
                 {
-                    foreach (Poly3 poly in soliObj.mCySolid.GetFacesPolysPlaneSpecific(plane))
+                    foreach (Poly3Ex poly in soliObj.mCySolid.GetFacesPolysPlaneSpecific(plane))
                     {
                         // Only the outer contour is scanned; any inner contours of the face are
                         // ignored.

@@ -260,7 +260,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 try
                 {
                     bool cut = false;
-                    if (mNode.Attributes.GetValue("CutAlong", out cut))
+                    if (mNode.Attributes.GetValue("CutAlong", ref cut))
                     {
                         return cut;
                     }
@@ -281,7 +281,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             {
                 try
                 {
-                    mNode.Attributes.SetValue("CutAlong", value);
+                    mNode.Attributes.SetValue("CutAlong", value, false);
                 }
                 catch (Exception ex)
                 {
@@ -301,7 +301,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 try
                 {
                     double h = 0.0;
-                    if (mNode.Attributes.GetValue("EditionHeight", out h))
+                    if (mNode.Attributes.GetValue("EditionHeight", ref h))
                     {
                         return h;
                     }
@@ -320,7 +320,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             {
                 try
                 {
-                    mNode.Attributes.SetValue("EditionHeight", value);
+                    mNode.Attributes.SetValue("EditionHeight", value, false);
                 }
                 catch (Exception ex)
                 {

@@ -89,7 +89,7 @@ namespace Brivelin.AECPlus.Elements.Common
 				this.preInitSize = (Size) rm.GetObject("$this.MinimumSize");
 				this.preInitText = rm.GetString("$this.Text");
 			}
-            else { InitializeControls (); }
+            else { InitializeComponent (); }
 		}
 
 		#endregion Konstruktoren
@@ -902,7 +902,7 @@ namespace Brivelin.AECPlus.Elements.Common
 		{
 			base.PostInitialize ();
 
-            this.InitializeControls();
+            this.InitializeComponent();
 		}
 
         #endregion Initialisierung

@@ -56,7 +56,7 @@ namespace Brivelin.AECPlus.Elements.Common
             }
             else
             {
-                InitControls();
+                InitializeComponent();
             }
         }
         

@@ -1039,10 +1039,10 @@ namespace Brivelin.AECPlus.Elements.Panels
 
                 foreach (Triangle3 triangle in triangle_poly)
                 {
-                    var v1 = node.AddVertex(triangle.p1, new CyMath.Vector2(triangle.p1.x, triangle.p1.y));
-                    var v2 = node.AddVertex(triangle.p2, new CyMath.Vector2(triangle.p2.x, triangle.p2.y));
-                    var v3 = node.AddVertex(triangle.p3, new CyMath.Vector2(triangle.p3.x, triangle.p3.y));
-                    int ff = node.AddFace();
+                    node.AddVertex(triangle.p1, new CyMath.Vector2(triangle.p1.x, triangle.p1.y));
+                    node.AddVertex(triangle.p2, new CyMath.Vector2(triangle.p2.x, triangle.p2.y));
+                    node.AddVertex(triangle.p3, new CyMath.Vector2(triangle.p3.x, triangle.p3.y));
+                    node.AddFace();
                 }
 
                 return node;

@@ -134,11 +134,11 @@ namespace Brivelin.AECPlus.Elements.Roof
                     }
                     // The element takes the crease's global placement, so its geometry lines up
                     // with the crease's frame.
-                    Transformation.Matrix.CopyValuesFrom(creaseMatrix);
+                    Transformation.Matrix.CopyValuesFrom(new Matrix4(creaseMatrix));
 
                     // One outline can project to several polygons, and each of them gets its own
                     // solid.
-                    Poly3s outlines = crease.CalcVertialProjectionPolygon(thisOutline, false);
+                    Poly3List outlines = crease.CalcVertialProjectionPolygon(thisOutline, false);
 
                     foreach (Poly3 projectedOutline in outlines)
                     {

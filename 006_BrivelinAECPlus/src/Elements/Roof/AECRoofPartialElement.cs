@@ -266,7 +266,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 		public new AECRoofPartialProperties BaseProps
 		{ 
 			get {
-				foreach (IBaseProperties prop in this.objectProps)
+				foreach (BaseProperties prop in this.objectProps)
 				{
 					AECRoofPartialProperties rfProps = prop as AECRoofPartialProperties;
 					if (rfProps != null)
@@ -282,7 +282,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 		public AECProperties GetAECProperties
 		{ 
 			get {
-				foreach (IBaseProperties prop in this.Properties)
+				foreach (BaseProperties prop in this.Properties)
 				{
 					AECProperties rfProps = prop as AECProperties;
 					if (rfProps != null)

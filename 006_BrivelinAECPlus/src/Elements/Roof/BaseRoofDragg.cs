@@ -244,7 +244,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
         if (creaseLoc == null) {
           return;
         }
-        this.Transformation.Matrix.CopyValuesFrom(creaseLoc);
+        this.Transformation.Matrix.CopyValuesFrom(new Matrix4(creaseLoc));
 
         // Convert to 3d
         Poly3 contourPoly3 = new Poly3(poly2, 0.0);
@@ -369,10 +369,10 @@ namespace Brivelin.AECPlus.Elements.Roof {
           roofDragg.multiTool3D = theTool;
           roofDragg.Parent = roofCrease;
 
-          if (roofDragg.ShowDialog(Application.MDIParent as System.Windows.Forms.IWin32Window) == PageDialogResult.OK)
+          if (roofDragg.ShowDialog(Application.MDIParent as System.Windows.Forms.IWin32Window) == System.Windows.Forms.DialogResult.OK)
           {
             roofCrease.InitDelegates(TreeMutationReason.Changed);
-            roofCrease.InsertBough(roofDragg);
+            roofCrease.InsertBough(roofDragg, Document.UndoMode.CreateItem);
 
             return true;
           }

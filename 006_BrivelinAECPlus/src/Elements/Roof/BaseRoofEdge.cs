@@ -24,7 +24,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
   /// </summary>
   public class BaseRoofEdge : AECRoofPartialElement {
     //-------------------------------------------------------------------------
-    public BaseRoofEdge() : base(null) { }
+    public BaseRoofEdge() : base((Document)null) { }
     /// <summary>
     /// copy constructor
     /// </summary>
