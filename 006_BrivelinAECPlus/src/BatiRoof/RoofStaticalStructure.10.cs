@@ -143,7 +143,7 @@ namespace Brivelin.AECPlus.BatiRoof
     BeamPurlin pfetteI = listSortPurlins[i];
     BeamPurlin pfetteJ = null;
     // Wenn Auflagerelement ein BeamAngleValley ist dann Auflagerelement ausschneiden.
-    if (beam.Bough.Typ == (int)eID.t_Beam_Angle_Valley)
+    if (beam.Bough.Typ == (int)eClientType.HipBeam || beam.Bough.Typ == (int)eClientType.ValleyBeam)
     {
      for (int j = 0; j < listSortPurlins.Count; ++j)
      {
@@ -383,7 +383,7 @@ namespace Brivelin.AECPlus.BatiRoof
    {
     // Beams of type t_Beam_Angle_Valley are handled as valley beams with board joints; every other
     // BeamAngleValley joins the board list together with all BeamValleyBoard elements.
-    if (v.Bough.Typ == (int)eID.t_Beam_Angle_Valley)
+    if (v.Bough.Typ == (int)eClientType.HipBeam || v.Bough.Typ == (int)eClientType.ValleyBeam)
     {
      // Nur Kehrlatten.
            hips.Add(v);
