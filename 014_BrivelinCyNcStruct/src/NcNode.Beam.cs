@@ -395,6 +395,15 @@ namespace Brivelin.CyNcStruct
         }
 
         /// <returns>true für einen Schnittknoten (Differenz mit dem Vaterknoten).</returns>
+        /// <summary>
+        /// Stellt die Balkenenden neu her: Bewegungen und Parameter (Länge) werden neu berechnet, so
+        /// dass der Balken ohne die entfernten Bearbeitungen an seinen Enden steht.
+        /// </summary>
+        public bool CNC_InitBeamEnds()
+        {
+            return ComputeMovementsAndParameter();
+        }
+
         public bool CNC_IsCutNode()
         {
             return this.BooleanOperation == eBooleanOperation.eDifference;

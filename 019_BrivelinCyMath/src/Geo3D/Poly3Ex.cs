@@ -142,6 +142,43 @@ namespace Brivelin.CyMath.Geo3D
             return new DissectionResult3(result, Matrix4.Multiply(Matrix4.Translation(0.0, 0.0, z), toWorld));
         }
 
+        /// <summary>
+        /// Unites polygons lying in one plane, that of the first: as Dissect, they are turned so
+        /// the plane lies parallel to XY, united there (Poly2Ex.Union) and the results turned back.
+        /// </summary>
+        public static Poly3ExList Union(Poly3ExList polys)
+        {
+            if (polys == null || polys.Count < 2)
+                return polys;
+            Matrix4 toWorld = new Matrix4();
+            toWorld.InitNormalRotated(Util.AxisType.ZAxis, polys[0].GetPolygonPlane().Normal);
+            Matrix4 toPlane = toWorld.Inverse();
+            Poly2ExList flat = new Poly2ExList();
+            double z = 0.0;
+            foreach (Poly3Ex poly in polys)
+            {
+                Poly2List contours2 = new Poly2List(poly.Contours.Count);
+                foreach (Poly3 p in poly.Contours)
+                {
+                    Poly3 turned = new Poly3(p);
+                    turned.Transform(toPlane);
+                    if (turned.PointCount > 0)
+                        z = turned.Points[0].z;
+                    contours2.Add(new Poly2(turned));
+                }
+                flat.Add(new Poly2Ex(contours2));
+            }
+            Matrix4 back = Matrix4.Multiply(Matrix4.Translation(0.0, 0.0, z), toWorld);
+            Poly3ExList result = new Poly3ExList();
+            foreach (Poly2Ex united in Poly2Ex.Union(flat))
+            {
+                Poly3Ex poly3 = new Poly3Ex(united, 0.0);
+                poly3.Transform(back);
+                result.Add(poly3);
+            }
+            return result;
+        }
+
         public void AddHole(Poly3 poly)
         {
             poly.Closed = true;

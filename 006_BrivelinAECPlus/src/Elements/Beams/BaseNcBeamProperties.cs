@@ -22,6 +22,15 @@ namespace Brivelin.AECPlus.Elements.Beams
     public BaseNcBeamProperties(BaseNcBeamProperties source, NcNode ncNode)
       : base(source, ncNode) { }
 
+    /// <summary>
+    /// A copy of the source whose beam node is moved by matrix (the beam's local frame).
+    /// </summary>
+    public BaseNcBeamProperties(BaseNcBeamProperties source, Matrix34 matrix)
+      : base(source)
+    {
+      mNode.TransformCoordinates(true, matrix);
+    }
+
     #endregion
     // CTORS
 

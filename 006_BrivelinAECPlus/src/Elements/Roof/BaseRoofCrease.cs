@@ -341,7 +341,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                     bp.Bough.SetParaDouble(SL.L(199092), rayAxis.Dir.Length);
                     // Clearing the geometry clients and reinitialising the beam ends throws away
                     // earlier cuts, so the automatic beam is rebuilt at the plain axis length.
-                    bp.Bough.Geometry.Clients.Clear();
+                    bp.Bough.Clients.Clear();
                     bp.Bough.CNC_InitBeamEnds();
 
                     // KON transformieren, AufmEle ermitteln & Geometrie erstellen
@@ -732,7 +732,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         {
             try
             {
-                BaseOpeningList release = CreaseProperties.Data.RoofWindowList;
+                BaseObjectCollList release = CreaseProperties.Data.RoofWindowList;
                 if (release != null)
                 {
                     release.Clear();

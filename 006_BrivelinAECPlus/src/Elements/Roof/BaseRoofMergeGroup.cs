@@ -1204,7 +1204,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 				BaseRoofShape br = theRoof.BaseObjectReference as BaseRoofShape;
 				if (null != br)
 				{
-					if (FlagSet.AnyFlagsSet(br.ShapeProps.IsMergeGroupElement, RoofShapeProps.IsMGEFlags.Cutter))
+					if (FlagSet.AnyFlagsSet(br.ShapeProps.IsMergeGroupElement, RoofShapeProperties.IsMGEFlags.Cutter))
 					{
 						addSolid = false;
 					}
@@ -1325,7 +1325,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 				BaseRoofShape br = theRoof.BaseObjectReference as BaseRoofShape;
 				if (null != br)
 				{
-					if (FlagSet.AnyFlagsSet(br.ShapeProps.IsMergeGroupElement, RoofShapeProps.IsMGEFlags.Cutter))
+					if (FlagSet.AnyFlagsSet(br.ShapeProps.IsMergeGroupElement, RoofShapeProperties.IsMGEFlags.Cutter))
 					{
 						addSolid = false;
 					}

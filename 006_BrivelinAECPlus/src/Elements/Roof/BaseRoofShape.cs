@@ -496,7 +496,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         {
             try
             {
-                foreach ( IBaseOpening childElement in this.Openings)
+                foreach ( BaseOpening childElement in this.Openings)
                 {
                     BaseRoofWindow window   = childElement as BaseRoofWindow;
                     if ( window != null)
@@ -2261,7 +2261,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 NcTree tree             = this.CreateRoofStructureTree();
                 if ( tree != null)
                 {
-                    Solid solid             = tree.CreateSolids( null);
+                    SolidObjCollection solid    = tree.CreateSolids( null);
                     if ( solid != null)
                     {
                         FormTimberPartsListExample form = new FormTimberPartsListExample( tree);

@@ -48,7 +48,8 @@ namespace Brivelin.AECPlus.Elements.Roof
             {
                 // The copy gets its own clone of the line list, so rebuilding one element's lines
                 // never changes another's.
-                this.lines = src.lines.Clone() as Line3List;
+                this.lines = new Line3List();
+                this.lines.AddRange(src.lines);
             }
         }
 
@@ -399,7 +400,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 // Update
                 if (visualizationObject != null)
                 {
-                    this.DisposeVisualizationObject();
+                    this.DisposeVisualizationObject(false);
                 }
 
                 this.ClearSolidGeometry();
@@ -546,7 +547,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 else
                 {
                     BaseRoofTileSeperate aBaseRoofTileSeperate = new BaseRoofTileSeperate(theTool.Document, surface, properties);
-                    aRoofCrease.AddChildElement(aBaseRoofTileSeperate);
+                    aRoofCrease.AddChildElement(aBaseRoofTileSeperate, false);
                     // The matrix is set after AddChildElement, once the crease is the parent.
                     // ConstructSolidGeometry looks up that parent.
                     aBaseRoofTileSeperate.Transformation.Matrix = new Matrix4(aRoofCrease.GetGlobalMatrix());
@@ -682,7 +683,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
                         // The roof tree is taken out of the document while its separators change,
                         // then inserted again in one step.
-                        aRoof.RemoveTreeFromDocument();
+                        aRoof.RemoveTreeFromDocument(TreeArgs.defaultTreeArgs);
 
                         //Create or update the separators on all roof surfaces.
                         foreach (BaseRoofSurface aSurface in aRoof.FindChildren(typeof(BaseRoofSurface), true))
@@ -690,7 +691,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                             InsertIntoCrease(theTool, aSurface, newBaseRoofTileSeperate.TileProperties);
                         }
 
-                        aRoof.InsertTreeToDocument(aFoil, true);
+                        aRoof.InsertTreeToDocument(TreeArgs.defaultTreeArgs, aFoil, true);
 
                     }
                     else

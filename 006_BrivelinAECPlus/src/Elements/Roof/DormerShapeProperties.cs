@@ -177,7 +177,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 				baseDormer.ParentSection = firstSection.SectionProperties.Data;
 
                 // Einbinden des Gauben in die Section
-				firstSection.AddChildElement(baseDormer);
+				firstSection.AddChildElement(baseDormer, false);
 
 				DormerShapeProperties dsp = (baseDormer.DormerProperties as DormerShapeProperties);
 				if (dsp != null)

@@ -76,12 +76,12 @@ namespace Brivelin.AECPlus.Elements.Roof
                     BaseRoofCrease aRc = aRf.DoubleRoofCrease;
                     if (aRc != null)
                     {
-                        aSurfacesList.AddRange(aRc.GetRoofSurfaces(true));
+                        aSurfacesList.AddRange(aRc.ChildSurfaceElements(true));
                         continue;
                     }
                 }
                 //Roof Only
-                aSurfacesList.AddRange(aRf.GetRoofSurfaces(true));
+                aSurfacesList.AddRange(aRf.ChildSurfaceElements(true));
             }
             return aSurfacesList;
         }

@@ -253,7 +253,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             {
                 if (this.Preview3D != null)
                 {
-                    switch (eventArgs.EventType)
+                    switch (eventArgs.Reason)
                     {
                         default:
                             if (this.PreviewObject == null)
@@ -299,7 +299,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
         public override bool WriteDefaults(CyDialogDefaultsEventArgs eventArgs)
         {
-            AECEvents.FireOnInsertBaseObject(this, new AECEventArgs(eventArgs.CurrentPage, eAECEventArgsDescription.eCheckObjectType));
+            AECEvents.FireOnInsertBaseObject(this, new AECEventArgs(eventArgs.DialogPage, eAECEventArgsDescription.eCheckObjectType));
             bool result = base.WriteDefaults(eventArgs);
             CyConfigCategory cat = eventArgs.ConfigCategory;
             return result;
@@ -331,6 +331,16 @@ namespace Brivelin.AECPlus.Elements.Roof
         private bool isFreeTimberWork ;
 
         private int isMergeGroupElement = 0;
+
+        /// <summary>
+        /// Flags of IsMergeGroupElement: Cutter marks a roof of a merge group that only cuts the
+        /// others and adds no solid of its own.
+        /// </summary>
+        [Flags]
+        public enum IsMGEFlags
+        {
+            Cutter = 1
+        }
 
         public int IsMergeGroupElement { get { return isMergeGroupElement; } set { isMergeGroupElement = value; } }
 
