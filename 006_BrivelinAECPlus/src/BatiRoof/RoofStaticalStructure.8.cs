@@ -158,7 +158,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                             // The dormer vertices that are roof edges get the same node as the
                             // board, so they resolve to this board later.
-                            Brivelin.CyMath.Collections.Vector3List vertices = Brivelin.AECPlus.Elements.Beams.BeamValleyBoard.GetDormerVertices(edge, edge.Info.ParentSurface);
+                            Brivelin.CyMath.Collections.Vector3List vertices = Brivelin.AECPlus.Elements.Beams.BeamValleyBoard.GetEqualizeDegreeLines(edge, edge.Info.ParentSurface);
                             if (vertices != null)
                             {
                                 for (int i = 0; i < vertices.Count; i++)

@@ -545,6 +545,18 @@ namespace Brivelin.AECPlus.Elements.Beams
 		}
 
 		/// <summary>
+		/// The roof edge the joint runs along resolves to the joint's node, as a valley board's
+		/// edges resolve to the board's.
+		/// </summary>
+		internal void CreateTrimmerGeometry(GarmeZo.GarmeZoEdge edge)
+		{
+			if (edge != null && edge.Info != null)
+			{
+				edge.Info.NcComponent = this.Bough;
+			}
+		}
+
+		/// <summary>
 		/// Add element
 		/// </summary>
 		/// <param name="L"></param>
