@@ -48,5 +48,25 @@ namespace DortaRo.Elements
                 }
             }
         }
+
+        /// <summary>
+        /// Cuts the openings registered on the element out of its new solids.
+        /// </summary>
+        internal static void CreateOpeningArea(AECElement ele)
+        {
+            ele.CutOutOpenings();
+        }
+
+        /// <summary>
+        /// Fills the element's face polygons, which the area calculations read, anew from its solids.
+        /// </summary>
+        internal static void CreateCalculationPolys2(AECElement ele)
+        {
+            ele.FacesPolys.Clear();
+            foreach (Brivelin.CySolid.Solid solid in ele.Solids)
+            {
+                ele.FacesPolys.AddRange(solid.FacesPolys());
+            }
+        }
 	}
 }
