@@ -496,7 +496,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         {
             try
             {
-                foreach ( IBaseOpening childElement in this.Openings)
+                foreach ( BaseOpening childElement in this.Openings)
                 {
                     BaseRoofWindow window   = childElement as BaseRoofWindow;
                     if ( window != null)
@@ -2261,7 +2261,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 NcTree tree             = this.CreateRoofStructureTree();
                 if ( tree != null)
                 {
-                    Solid solid             = tree.CreateSolids( null);
+                    SolidObjCollection solid    = tree.CreateSolids( null);
                     if ( solid != null)
                     {
                         FormTimberPartsListExample form = new FormTimberPartsListExample( tree);
@@ -2664,7 +2664,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
         private void     InsertTiePieces( RoofStaticalStructure stat)                
         {
-            BaseObjectCollList attacheList     = RoofStaticalStructure.FindAttachedElements( this, null);
+            BaseObjectCollList attacheList     = RoofStaticalStructure.GetAECBeamTiePieceCollByConditon( this, null);
 
             if ( attacheList.Count > 0)
             {
@@ -3303,7 +3303,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
                         if ( convertRafters)
                         {
-                            roofStat.CreateNcJoints();
+                            roofStat.GenerateAngleAndValley();
                             roofStat.CalculateAll( null);
                             foreach ( BaseRoofCrease baseCrease in roofShape.FindChildren( typeof ( BaseRoofCrease), true))
                             {
