@@ -104,6 +104,83 @@ namespace Brivelin.CyNcStruct
         }
 
         /// <summary>
+        /// Stab mit elliptischem Querschnitt width x height (aus segments Punkten) der Länge length
+        /// längs der x-Achse von matrix, der Querschnitt mittig auf der Achse; mit wallThickness
+        /// über 0 (und unter der halben Breite und Höhe) ein Rohr dieser Wanddicke.
+        /// </summary>
+        public NcNode CreateBeamNodeEllipse(bool withBeams, string name, Matrix34 matrix, eAxisPosture posture, double length, double width, double height, double wallThickness, int segments, int matID)
+        {
+            Solid tube = SweepCross(Ellipse(width, height, segments), 0.0, length, matID);
+            if (wallThickness > 0.0 && 2.0 * wallThickness < Math.Min(width, height))
+            {
+                tube.Difference(SweepCross(Ellipse(width - 2.0 * wallThickness, height - 2.0 * wallThickness, segments), -0.01, length + 0.01, matID));
+            }
+            return CreateSectionBeam(name, matrix, length, width, height, tube, matID);
+        }
+
+        /// <summary>
+        /// Stab mit Doppel-T-Querschnitt (Breite width, Höhe height, Flansche flange und Steg web
+        /// dick) der Länge length längs der x-Achse von matrix, der Querschnitt mittig auf der Achse.
+        /// </summary>
+        public NcNode CreateBeamNodeDoubleT(bool withBeams, string name, Matrix34 matrix, eAxisPosture posture, double length, double width, double height, double flange, double web, int matID)
+        {
+            double w = 0.5 * width, h = 0.5 * height, t = 0.5 * web;
+            double[] ys = { -w, w, w, t, t, w, w, -w, -w, -t, -t, -w };
+            double[] zs = { -h, -h, flange - h, flange - h, h - flange, h - flange, h, h, h - flange, h - flange, flange - h, flange - h };
+            Poly2 cross = new Poly2();
+            for (int i = 0; i < ys.Length; i++) cross.Points.Add(new Vector2(ys[i], zs[i]));
+            return CreateSectionBeam(name, matrix, length, width, height, SweepCross(cross, 0.0, length, matID), matID);
+        }
+
+        // Der Querschnitt cross (y, z) von x0 bis x1 längs x gezogen.
+        private static Solid SweepCross(Poly2 cross, double x0, double x1, int matID)
+        {
+            Poly3 section = new Poly3();
+            foreach (Vector2 v in cross.Points) section.Points.Add(new Vector3(x0, v.x, v.y));
+            Solid sol = new Solid();
+            sol.Sweep(section, new Vector3(x1 - x0, 0.0, 0.0), matID, matID, matID);
+            return sol;
+        }
+
+        private static Poly2 Ellipse(double width, double height, int segments)
+        {
+            Poly2 poly = new Poly2();
+            for (int i = 0; i < segments; i++)
+            {
+                double a = 2.0 * Math.PI * i / segments;
+                poly.Points.Add(new Vector2(0.5 * width * Math.Cos(a), 0.5 * height * Math.Sin(a)));
+            }
+            return poly;
+        }
+
+        // Stab mit dem festen Solid sol (im System matrix), Länge, Breite und Höhe als Parameter
+        // wie beim Quader.
+        private NcNode CreateSectionBeam(string name, Matrix34 matrix, double length, double width, double height, Solid sol, int matID)
+        {
+            try
+            {
+                NcNode node = new NcNode(this);
+                node.Name = name;
+                node.MaterialID = matID;
+                node.Movements.Add(new NcMovementMatrix(matrix));
+                node.Parameter.Set(new NcPara(Grammar.LEN, length, null));
+                node.Parameter.Set(new NcPara(Grammar.WDT, width, null));
+                node.Parameter.Set(new NcPara(Grammar.HGT, height, null));
+                SolidFix fix = new SolidFix(node, name, sol);
+                fix.MaterialID = matID;
+                node.Solids.Add(fix);
+                this.AddClient(node);
+                node.ComputeMovementsAndParameter();
+                return node;
+            }
+            catch (Exception LogE)
+            {
+                Logging.Log(this, LogE.StackTrace);
+            }
+            return null;
+        }
+
+        /// <summary>
         /// Balken aus dem Querschnitt cross (in y, z seines Systems), von Punkt zu Punkt der Bahn
         /// points (Welt) gezogen; das System ist matrix (x längs des Balkens der Länge length), der
         /// Querschnitt steht in seiner y-z-Ebene.

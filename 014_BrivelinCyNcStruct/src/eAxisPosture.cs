@@ -42,6 +42,8 @@ namespace Brivelin.CyNcStruct
         axpU = 14,
         aPostureZtoZ = 15,
         ePosture_XY = 16,
-        ePosture_XZ = 17
+        ePosture_XZ = 17,
+        // Name einer anderen Version (021, Stäbe: längs der Achse gerichtet); ohne eigenen Versatz.
+        gerichtet = 18
     }
 }

@@ -95,6 +95,31 @@ namespace Brivelin.CyNcStruct.CAM
             return last;
         }
 
+        /// <summary>
+        /// Freier Schnitt eines Elements (Stab oder Platte) mit einer oder zwei Ebenen wie
+        /// CNC_PlaceSaw; mit changeSide fällt die andere Seite der Ebenen weg.
+        /// </summary>
+        public static NcNode CNC_PlaceFreeCutOnPlanes(NcNode node, Vector3 point, PlanePN plane1, PlanePN plane2, bool changeSide, double distance)
+        {
+            try
+            {
+                if (node == null || point == null || (plane1 == null && plane2 == null)) return null;
+                Solid cut = null;
+                foreach (PlanePN plane in new PlanePN[] { plane1, plane2 })
+                {
+                    if (plane == null) continue;
+                    Solid half = HalfSpace(node, plane, point, !changeSide, distance);
+                    cut = cut == null ? half : Solid.Intersection(cut, half);
+                }
+                return AddCut(node, cut);
+            }
+            catch (Exception LogE)
+            {
+                Logging.Log(null, LogE.StackTrace);
+            }
+            return null;
+        }
+
         /// <returns>Ein großer Quader auf der wegfallenden Seite der Ebene, in Koordinaten des Knotens.</returns>
         private static Solid HalfSpace(NcNode node, PlanePN plane, Vector3 point, bool pointSide, double distance)
         {

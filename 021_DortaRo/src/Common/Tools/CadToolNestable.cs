@@ -180,7 +180,7 @@ namespace DortaRo.Common.Tools
         // the raw click.
         if (CurrentViewMap.ViewMan is ViewMan2D)
         {
-          RayXYZ ncRay = new NcPage(element.Bough, eRefPageTyp.gl, false).GetRay(0, 0);
+          RayXYZ ncRay = new NcPage(element.Bough, eRefPageTyp.eCenter, false).GetRay(0, 0);
 
           Point p = CurrentViewMap.WCtoDC(point);
           Ray r = (CurrentViewMap as ViewMapGeo).GetViewRay(p);

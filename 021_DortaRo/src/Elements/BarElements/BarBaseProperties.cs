@@ -219,9 +219,9 @@ namespace DortaRo.Elements.BarElements
       // the rebuilt beam keeps position and extent.
       NcTree tree = this.Bough.GetParentTree() as NcTree;
 
-      NcPage refPage = this.Bough.GetRefPage();
+      eRefPageTyp refPage = this.Bough.GetRefPage();
 
-      NcPage page = new NcPage(this.Bough, eRefPageTyp.lo, false);
+      NcPage page = new NcPage(this.Bough, eRefPageTyp.eCenter, false);
       Matrix34 m34 = this.Bough.ComputeGlobalMatrix();
       double l = page.sizeX;
       CreateCrossSection(tree, m34, l);

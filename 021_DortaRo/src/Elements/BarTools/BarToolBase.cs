@@ -235,7 +235,7 @@ namespace DortaRo.Elements.BarTools
             Matrix34 barEleMat = GetBarMatrix(barAxis);
             BarBaseProperties currProps = new BarBaseProperties(mBarProps);
             currProps.lenXEditable = lenXEditable;
-            currProps.AxisPosture = eAxisPosture.Waagrecht;
+            currProps.AxisPosture = eAxisPosture.HORIZONTAL;
             BarBaseElement barEleTemp = NewBarElement(barEleMat, currProps);
 
             if (barEleTemp != null)
