@@ -106,11 +106,14 @@ namespace Brivelin.AECPlus.BatiRoof
 
         /// <summary>
         /// The trimmer joints of the crease follow the trimmer axes by position: joint i takes the
-        /// node of axis i, axes beyond the list get new joints (bound to their opening); the
-        /// caller removes the joints left over.
+        /// node of axis i, axes beyond the list get new joints (bound to their opening), and the
+        /// joints left over are removed. An axis on the node of a joint edited by hand only
+        /// rebuilds that joint.
         /// </summary>
         internal static void DeleteUnUsedRafters(BaseRoofCrease crease, RayXYZArray trimmerAxes, BaseObjectCollList trimmerJoints)
         {
+            BaseObjectCollList allJoints = crease.FindChildren(typeof(BeamTrimmerJoint), true);
+            int used = 0;
             for (int i = 0; i < trimmerAxes.Count; i++)
             {
                 TrimmerJointData data = trimmerAxes.Item(i).Tag as TrimmerJointData;
@@ -118,16 +121,28 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     continue;
                 }
-                if (i < trimmerJoints.Count)
+                BeamTrimmerJoint joint = null;
+                foreach (BeamTrimmerJoint candidate in allJoints)
                 {
-                    BeamTrimmerJoint joint = trimmerJoints[i] as BeamTrimmerJoint;
+                    if (candidate.IsManuel(ComponentManuelFlags.geometrical) && object.ReferenceEquals(candidate.Bough, data.trimmerNode))
+                    {
+                        joint = candidate;
+                    }
+                }
+                if (joint != null)
+                {
+                    joint.ConstructSolidGeometry();
+                }
+                else if (used < trimmerJoints.Count)
+                {
+                    joint = trimmerJoints[used++] as BeamTrimmerJoint;
                     joint.Bough = new NcTree().Root.AddClient(data.trimmerNode);
                     joint.ConstructSolidGeometry();
                 }
                 else
                 {
                     BaseNcBeamProperties properties = new BaseNcBeamProperties(BeamTrimmerJoint.GetDefaultProperties(crease, data.location), data.trimmerNode);
-                    BeamTrimmerJoint joint = new BeamTrimmerJoint(crease.Document, properties);
+                    joint = new BeamTrimmerJoint(crease.Document, properties);
                     AECElement opening = ((C1Poly3W)data.holeSurface).Tag as AECElement;
                     if (opening == null && ((C1Poly3W)data.holeSurface).Tag is RoofHoleTag)
                     {
@@ -141,11 +156,20 @@ namespace Brivelin.AECPlus.BatiRoof
                     joint.ConstructSolidGeometry();
                 }
             }
+            for (int i = used; i < trimmerJoints.Count; i++)
+            {
+                AECElement joint = trimmerJoints[i] as AECElement;
+                AECElement parent = joint.Parent as AECElement;
+                if (parent != null)
+                {
+                    parent.RemoveChildElement(joint, false);
+                }
+            }
         }
 
         /// <summary>
         /// The tie piece trimmers of one crease from their axes: a joint the axis was made for is
-        /// rebuilt on the axis's node and taken out of the list, any other axis gets a new joint
+        /// rebuilt on the axis's node (one edited by hand keeps its own) and taken out of the list, any other axis gets a new joint
         /// of its tie piece layer, bound to its opening.
         /// </summary>
         private void TrimmerCreateTiePieces(BaseRoofCrease roofCrease, RayXYZArray trimmerAxes, ref BaseObjectCollList existTrimmers)
@@ -158,14 +182,18 @@ namespace Brivelin.AECPlus.BatiRoof
                     continue;
                 }
                 BeamTrimmerJoint joint = tag.Joint;
-                if (joint != null && existTrimmers.Contains(joint))
+                if (joint != null)
                 {
+                    // a joint edited by hand keeps its own node (the axis carries it)
                     if (!joint.IsManuel(ComponentManuelFlags.geometrical))
                     {
                         joint.Bough = new NcTree().Root.AddClient(tag.Node);
                     }
                     joint.ConstructSolidGeometry();
-                    existTrimmers.Remove(joint);
+                    if (existTrimmers.Contains(joint))
+                    {
+                        existTrimmers.Remove(joint);
+                    }
                     continue;
                 }
                 BaseNcBeamProperties properties = new BaseNcBeamProperties(BeamTrimmerJoint.GetDefaultProperties(roofCrease, tag.Location), tag.Node);
