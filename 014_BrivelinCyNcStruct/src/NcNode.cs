@@ -116,7 +116,7 @@ namespace Brivelin.CyNcStruct
         /// </summary>
         public NcBaseObj Clone()
         {
-            return Clone(new NcTree());
+            return new NcTree().Root.InsertBough(this);
         }
 
         /// <summary>
