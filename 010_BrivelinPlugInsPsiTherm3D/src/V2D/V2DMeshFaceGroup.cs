@@ -17,7 +17,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.V2D
   [Serializable()]
   class V2DMeshFaceGroup : V2DObject
   {
-    private A.GS faceGroup = null;
+    private PVAtoView3DData faceGroup = null;
 
     private ViewManSection viewManSecRef = null;
     private Matrix4 m4C_to_WC = null;
@@ -27,7 +27,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.V2D
 
     //==========================================================================
 
-    public V2DMeshFaceGroup(A.GS group, ViewManSection viewMan, Color fillColor, V2DObjectBehaviorFlags flags)
+    public V2DMeshFaceGroup(PVAtoView3DData group, ViewManSection viewMan, Color fillColor, V2DObjectBehaviorFlags flags)
       : base(flags)
     {
       faceGroup = group;

@@ -26,6 +26,7 @@ using Brivelin.CyAEC.Collections;
 using Brivelin.AECPlus.Elements.Common;
 
 using Brivelin.CyNcStruct;
+using DortaRo.Elements.SlabElements;
 
 
 using Brivelin.PlugIns.PsiTherm3D.Mesh;

@@ -19,6 +19,7 @@ using Brivelin.CyCore.Graphics2D;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Public;
 using Brivelin.CyGUI.Base;
+using DortaRo.Elements.BarElements;
 using Brivelin.AECPlus.Elements;
 using Brivelin.PlugIns.PsiTherm3D.Mesh;
 using Brivelin.PlugIns.PsiTherm3D.MathTools.VisibleSurfaceDetection;
