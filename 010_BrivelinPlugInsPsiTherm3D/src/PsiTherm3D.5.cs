@@ -62,9 +62,9 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 // Guide handling is attached before the push, so guides are available as soon as
                 // the tool becomes active.
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                // Pushing with addToHistory records the tool in the stack history. Every drawing
+                // The tool is pushed on top of the stack (the cursor cleared). Every drawing
                 // command below starts its tool this way.
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
             }
             catch (Exception ex)
             {
@@ -94,7 +94,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 // bound to a plane.
                 SuperSlabToolRect superBarToolPlane2P = new SuperSlabToolRect(view.Document, view.ActiveFoil, ResourceHelper.GetString(11816));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
             }
             catch (Exception ex)
             {
@@ -110,7 +110,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
                 SuperSlabToolRectOnPlane superBarToolPlane2P = new SuperSlabToolRectOnPlane(view.Document, view.ActiveFoil, ResourceHelper.GetString(11853));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
             }
             catch (Exception ex)
             {
@@ -125,7 +125,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
                 SuperSlabToolPoly superBarToolPlane2P = new SuperSlabToolPoly(view.Document, view.ActiveFoil, ResourceHelper.GetString(11900));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
             }
             catch (Exception ex)
             {
@@ -141,7 +141,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
                 SuperSlabToolPolyOnPlane superBarToolPlane2P = new SuperSlabToolPolyOnPlane(view.Document, view.ActiveFoil, ResourceHelper.GetString(11937));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
             }
             catch (Exception ex)
             {
@@ -157,7 +157,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
                 RoofToolSingle superBarToolPlane2P = new RoofToolSingle(view.Document, view.ActiveFoil, ResourceHelper.GetString(11984));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
             }
             catch (Exception ex)
             {
@@ -173,7 +173,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
                 RoofToolHipRafter superBarToolPlane2P = new RoofToolHipRafter(view.Document, view.ActiveFoil, ResourceHelper.GetString(12033));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
             }
             catch (Exception ex)
             {
@@ -189,7 +189,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
                 RoofToolValleyRafter superBarToolPlane2P = new RoofToolValleyRafter(view.Document, view.ActiveFoil, ResourceHelper.GetString(12088));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
             }
             catch (Exception ex)
             {
@@ -209,7 +209,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 // tells them apart.
                 BoundaryAreaToolRectOnPlane superBarToolPlane2P = new BoundaryAreaToolRectOnPlane(view.Document, view.ActiveFoil, BoundaryType.inside, ResourceHelper.GetString(12149));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
 
             }
             catch (Exception ex)
@@ -229,7 +229,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 // the same title and boundary type.
                 BoundaryAreaToolPolyOnPlane superBarToolPlane2P = new BoundaryAreaToolPolyOnPlane(view.Document, view.ActiveFoil, BoundaryType.inside, ResourceHelper.GetString(12149));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
 
             }
             catch (Exception ex)
@@ -247,7 +247,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 
                 BoundaryAreaToolRectOnPlane superBarToolPlane2P = new BoundaryAreaToolRectOnPlane(view.Document, view.ActiveFoil, BoundaryType.outside, ResourceHelper.GetString(12149));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
 
             }
             catch (Exception ex)
@@ -265,7 +265,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 
                 BoundaryAreaToolPolyOnPlane superBarToolPlane2P = new BoundaryAreaToolPolyOnPlane(view.Document, view.ActiveFoil, BoundaryType.outside, ResourceHelper.GetString(12149));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
 
             }
             catch (Exception ex)
@@ -283,7 +283,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 
                 BoundaryAreaToolRectOnPlane superBarToolPlane2P = new BoundaryAreaToolRectOnPlane(view.Document, view.ActiveFoil, BoundaryType.free, ResourceHelper.GetString(12149));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
 
             }
             catch (Exception ex)
@@ -301,7 +301,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 
                 BoundaryAreaToolPolyOnPlane superBarToolPlane2P = new BoundaryAreaToolPolyOnPlane(view.Document, view.ActiveFoil, BoundaryType.free, ResourceHelper.GetString(12149));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
 
             }
             catch (Exception ex)
@@ -321,7 +321,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 // shared by all six variants, and BoundaryType selects the kind.
                 BoundarySlabToolRectOnPlane superBarToolPlane2P = new BoundarySlabToolRectOnPlane(view.Document, view.ActiveFoil, BoundaryType.inside, ResourceHelper.GetString(12194));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
 
             }
             catch (Exception ex)
@@ -339,7 +339,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 
                 BoundarySlabToolPolyOnPlane superBarToolPlane2P = new BoundarySlabToolPolyOnPlane(view.Document, view.ActiveFoil, BoundaryType.inside, ResourceHelper.GetString(12194));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
 
             }
             catch (Exception ex)
@@ -357,7 +357,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 
                 BoundarySlabToolRectOnPlane superBarToolPlane2P = new BoundarySlabToolRectOnPlane(view.Document, view.ActiveFoil, BoundaryType.outside, ResourceHelper.GetString(12194));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
 
             }
             catch (Exception ex)
@@ -375,7 +375,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 
                 BoundarySlabToolPolyOnPlane superBarToolPlane2P = new BoundarySlabToolPolyOnPlane(view.Document, view.ActiveFoil, BoundaryType.outside, ResourceHelper.GetString(12194));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
 
             }
             catch (Exception ex)
@@ -393,7 +393,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 
                 BoundarySlabToolRectOnPlane superBarToolPlane2P = new BoundarySlabToolRectOnPlane(view.Document, view.ActiveFoil, BoundaryType.free, ResourceHelper.GetString(12194));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
 
             }
             catch (Exception ex)
@@ -409,7 +409,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
                 BoundarySlabToolPolyOnPlane superBarToolPlane2P = new BoundarySlabToolPolyOnPlane(view.Document, view.ActiveFoil, BoundaryType.free, ResourceHelper.GetString(12194));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
 
             }
             catch (Exception ex)
@@ -429,7 +429,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 // The rectangle and polygon U-value tools share title 12243.
                 UValueAreaToolRectOnPlane superBarToolPlane2P = new UValueAreaToolRectOnPlane(view.Document, view.ActiveFoil, ResourceHelper.GetString(12243));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
 
             }
             catch (Exception ex)
@@ -448,7 +448,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 
                 UValueAreaToolPolyOnPlane superBarToolPlane2P = new UValueAreaToolPolyOnPlane(view.Document, view.ActiveFoil, ResourceHelper.GetString(12243));
                 superBarToolPlane2P.OnAddGuides += this.OnToolAddGuides;
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
 
             }
             catch (Exception ex)
@@ -473,11 +473,11 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 // passed to goes on top, so the user picks bars first and the trim tool works on
                 // that pick. Swapping the two pushes would leave the trim tool on top with no
                 // selection tool feeding it.
-                view.Document.ToolStack.Push(superBarToolPlane2P, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P, true);
                 // Both tools in the pair share title 12305.
                 BarToolSelect superBarToolPlane2P2 = new BarToolSelect(view.Document, view.ActiveFoil, superBarToolPlane2P, ResourceHelper.GetString(12305), null, null);
                 superBarToolPlane2P2.statusText = x;
-                view.Document.ToolStack.Push(superBarToolPlane2P2, addToHistory: true);
+                view.Document.ToolStack.Push(superBarToolPlane2P2, true);
             }
             catch (Exception ex)
             {
@@ -497,10 +497,10 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 old1.statusText = text;
                 // Pushed below the select tool that follows. The select tool sits on top and
                 // receives this trim tool as its target.
-                view.Document.ToolStack.Push(old1, addToHistory: true);
+                view.Document.ToolStack.Push(old1, true);
                 BarToolSelect old2 = new BarToolSelect(view.Document, view.ActiveFoil, old1, ResourceHelper.GetString(12305), null, null);
                 old2.statusText = text;
-                view.Document.ToolStack.Push(old2, addToHistory: true);
+                view.Document.ToolStack.Push(old2, true);
 
             }
             catch (Exception ex)
@@ -522,12 +522,12 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 old1.statusText = text;
                 // The cut tool goes on the stack before its selection tool, so the selection runs
                 // first and then passes the elements to the cut tool.
-                view.Document.ToolStack.Push(old1, addToHistory: true);
+                view.Document.ToolStack.Push(old1, true);
                 // A general element selector is used here, unlike the bar-only BarToolSelect in
                 // the trim commands.
                 CadToolSelectElements old2 = new CadToolSelectElements(view.Document, view.ActiveFoil, old1, ResourceHelper.GetString(12349), null, null);
                 old2.statusText = text;
-                view.Document.ToolStack.Push(old2, addToHistory: true);
+                view.Document.ToolStack.Push(old2, true);
 
             }
             catch (Exception ex)
@@ -545,10 +545,10 @@ namespace Brivelin.PlugIns.PsiTherm3D
             // constructors or pushes goes to the caller, because this method has no try/catch.
             ElementToolCut cutTool = new ElementToolCut(view.Document, view.ActiveFoil, ResourceHelper.GetString(12349), null, Brivelin.CyCore.Tools.Tool.ExclusiveMode.ExclusiveToTopPaneStack, 2);
             cutTool.statusText = text;
-            view.Document.ToolStack.Push(cutTool, addToHistory: true);
+            view.Document.ToolStack.Push(cutTool, true);
             CadToolSelectElements selectTool = new CadToolSelectElements(view.Document, view.ActiveFoil, cutTool, ResourceHelper.GetString(12349), null, null);
             selectTool.statusText = text;
-            view.Document.ToolStack.Push(selectTool, addToHistory: true);
+            view.Document.ToolStack.Push(selectTool, true);
 
         }
 
@@ -569,10 +569,10 @@ namespace Brivelin.PlugIns.PsiTherm3D
             // The difference tool goes on the stack first and the selection tool on top of it, so
             // element selection is what runs first. The selection tool is given the difference
             // tool so that the chosen elements are handed on to it.
-            view.Document.ToolStack.Push(old1, addToHistory: true);
+            view.Document.ToolStack.Push(old1, true);
             CadToolSelectElements old2 = new CadToolSelectElements(view.Document, view.ActiveFoil, old1, ResourceHelper.GetString(12378), null, null);
             old2.statusText = text;
-            view.Document.ToolStack.Push(old2, addToHistory: true);
+            view.Document.ToolStack.Push(old2, true);
 
         }
 
@@ -583,7 +583,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             // command runs.
             Tool3DMoveXYZ moveTool = new Tool3DMoveXYZ(Brivelin.CyCore.Application.ActiveDocument, Brivelin.CyCore.Application.ActiveFoil, ResourceHelper.GetString(12417), null, Brivelin.CyCore.Tools.Tool.ExclusiveMode.ExclusiveToTopPaneStack);
             moveTool.OnAddGuides += this.OnToolAddGuides;
-            Brivelin.CyCore.Application.ActiveDocument.ToolStack.Push(moveTool, addToHistory: true);
+            Brivelin.CyCore.Application.ActiveDocument.ToolStack.Push(moveTool, true);
             // InitToolStack is called only after this tool is on the stack. Whatever it sets up
             // starts with the move tool already in place. The string passed in is the text it uses
             // for that setup.
@@ -594,7 +594,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             Tool3DMoveInPlane moveTool = new Tool3DMoveInPlane(Brivelin.CyCore.Application.ActiveDocument, Brivelin.CyCore.Application.ActiveFoil, ResourceHelper.GetString(12452), null, Brivelin.CyCore.Tools.Tool.ExclusiveMode.ExclusiveToTopPaneStack);
             moveTool.OnAddGuides += this.OnToolAddGuides;
-            Brivelin.CyCore.Application.ActiveDocument.ToolStack.Push(moveTool, addToHistory: true);
+            Brivelin.CyCore.Application.ActiveDocument.ToolStack.Push(moveTool, true);
             // As in OnMoveXYZ, the stack is initialised after the push. The string passed is
             // specific to moving in a plane.
             moveTool.InitToolStack(ResourceHelper.GetString(7908));
@@ -605,7 +605,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             Tool3DRotatePlane rotateTool = new Tool3DRotatePlane(Brivelin.CyCore.Application.ActiveDocument, Brivelin.CyCore.Application.ActiveFoil, ResourceHelper.GetString(12489), null, Brivelin.CyCore.Tools.Tool.ExclusiveMode.ExclusiveToTopPaneStack);
             rotateTool.OnAddGuides += this.OnToolAddGuides;
-            Brivelin.CyCore.Application.ActiveDocument.ToolStack.Push(rotateTool, addToHistory: true);
+            Brivelin.CyCore.Application.ActiveDocument.ToolStack.Push(rotateTool, true);
             // The stack is initialised after the push, with the rotate tool's own text.
             rotateTool.InitToolStack(ResourceHelper.GetString(8014));
         }
@@ -615,7 +615,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             Tool3DCopyXYZ copyTool = new Tool3DCopyXYZ(Brivelin.CyCore.Application.ActiveDocument, Brivelin.CyCore.Application.ActiveFoil, ResourceHelper.GetString(12530), null, Brivelin.CyCore.Tools.Tool.ExclusiveMode.ExclusiveToTopPaneStack);
             copyTool.OnAddGuides += this.OnToolAddGuides;
-            Brivelin.CyCore.Application.ActiveDocument.ToolStack.Push(copyTool, addToHistory: true);
+            Brivelin.CyCore.Application.ActiveDocument.ToolStack.Push(copyTool, true);
             // The stack is initialised after the push, with the copy tool's own text.
             copyTool.InitToolStack(ResourceHelper.GetString(8232));
         }

@@ -61,6 +61,14 @@ namespace Brivelin.PlugIns.PsiTherm3D
             return new Bitmap(LoadBitmap(name), sizeX, sizeY);
         }
 
+        /// <summary>
+        /// A text by its hidden id: the key the table gives for it (A.CLL.L), looked up as above.
+        /// </summary>
+        public static string GetString(int id)
+        {
+            return GetString(A.CLL.L(id));
+        }
+
         public static string GetString(string name)
         {
             try

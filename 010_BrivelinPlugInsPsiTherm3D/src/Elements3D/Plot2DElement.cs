@@ -18,6 +18,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 	using Brivelin.CyAEC.Elements;
 
 	using DraraLio.Fem2DHeat.Plot;
+	using ResourceHelper = Brivelin.PlugIns.PsiTherm3D.ResourceHelper;
 
 
 	#region class Plot2DProperties

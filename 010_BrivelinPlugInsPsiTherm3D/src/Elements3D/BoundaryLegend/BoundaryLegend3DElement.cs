@@ -21,6 +21,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
     using System.Drawing;
     using System.Runtime.Serialization;
     using static Brivelin.PlugIns.PsiTherm3D.PsiTherm3D;
+    using ResourceHelper = Brivelin.PlugIns.PsiTherm3D.ResourceHelper;
 
     [Serializable()]
     public class BoundaryLegend3DElement : AECElement, IToggleOffsetProvider, IPsiTherm3DElement, IPsiTherm3DPlotElement
