@@ -22,7 +22,9 @@ public enum eAECEventArgsDescription
     eCheckObjectForPosNumbers,
     eCheckRoofeditorPlugInExist,
     DrawingClass,
-    LineProperties
+    LineProperties,
+    // names of another version 010 uses
+    RenderObject
 }
 
 /// <summary>

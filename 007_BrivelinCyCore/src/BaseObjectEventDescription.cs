@@ -190,7 +190,12 @@ namespace Brivelin.CyCore
 		Removed = ObjectDocRemoved,
 		Resized = ObjectResized,
 		Rotated = ObjectRotated,
-		Transformed = ObjectTransformed
+		Transformed = ObjectTransformed,
+		// names of another version 010 uses
+		BaseProps = PropertySetChanged,
+		Destroy = ObjectDeleted,
+		Geometry = GeometryChanged,
+		ObjectTranslated = ObjectMoved
 	}
 
 }

@@ -3813,7 +3813,9 @@ namespace Brivelin.CyCore
         public enum UndoMode
         {
             None,
-            CreateItem
+            CreateItem,
+            // names of another version 010 uses
+            WithoutUndo = None
         }
     }
 }

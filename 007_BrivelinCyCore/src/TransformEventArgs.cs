@@ -15,7 +15,9 @@ namespace Brivelin.CyCore
 			translation_global,
 			rotate_global,
 			translation_local,
-			rotate_local
+			rotate_local,
+			// names of another version 010 uses
+			Move = translation_global
 		}
 
 		private Brivelin.CyCore.Collections.BaseObjectCollList objects;

@@ -41,7 +41,13 @@ namespace Brivelin.CyCore
       Visualization = Visualize,
       // names of another version 002 uses
       SelectSet = Selection,
-      Handle = 0x80000
+      Handle = 0x80000,
+      // names of another version 010 uses
+      UpdateContent = UpdateBaseObjectViews,
+      UpdateLayout = UpdateBaseObjectViews,
+      EnableLocking = AccumulateUpdates,
+      Plot2D = PlanOnly,
+      View2D = PlanOnly
    }
 
 }

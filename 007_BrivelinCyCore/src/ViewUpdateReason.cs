@@ -25,7 +25,10 @@ namespace Brivelin.CyCore
       Wireframe,
       // names of another version 006 uses
       WorkPlaneChange = InvalidateView,
-      UpdateCursor = ReplaceCursor
+      UpdateCursor = ReplaceCursor,
+      // names of another version 010 uses
+      Other = InvalidateView,
+      Repaint = InvalidateView
    }
 
 }

@@ -34,7 +34,9 @@ namespace Brivelin.DalraVel
         TOOLUSED,
         MOUSEDOWN,
         MOUSEMOVE,
-        MOUSEUP
+        MOUSEUP,
+        // names of another version 010 uses
+        ToolClick = click
     }
 
     /// <summary>

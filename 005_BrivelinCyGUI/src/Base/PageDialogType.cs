@@ -12,6 +12,8 @@ namespace Brivelin.CyGUI.Base
         RuntimeOnly,
         ModalDialog,
         // name of another version 006 uses
-        singlePageMode
+        singlePageMode,
+        // names of another version 010 uses
+        Singular = singlePageMode
 	}
 }

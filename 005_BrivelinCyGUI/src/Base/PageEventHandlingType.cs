@@ -77,6 +77,17 @@ namespace Brivelin.CyGUI.Base
         Dialog,
         CopyAndSet,
         CopyOnly,
-        SetOnly
+        SetOnly,
+        // names of another version 010 uses
+        AfterDataChange = ApplyDataChanged,
+        Changing = ValueChange,
+        Add,
+        Subtract,
+        Copy,
+        MouseDown,
+        OnButtonClickOrScroll,
+        SC_BIND,
+        UPDATE_DIALOG,
+        Uses
 	}
 }

@@ -65,6 +65,16 @@ namespace Brivelin.CyGUI.Base
         Pural = Plural,
         SINGULAR = Singular,
         Upper = UpperCase,
-        plural = Plural
+        plural = Plural,
+        // names of another version 010 uses
+        None = Standard,
+        CommonSingular = Singular,
+        FirstCapital = UpperFirstCase,
+        Full = Complete,
+        LowerPlural = PluralLower,
+        Lowercase = LowerCase,
+        PluralCased = Plural,
+        SingularLower = LowerSingular,
+        SingularUpper = UpperSingular
 	}
 }

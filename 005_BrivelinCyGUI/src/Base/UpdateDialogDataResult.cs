@@ -75,6 +75,30 @@ namespace Brivelin.CyGUI.Base
         DialogDataUpdated = DialogUpdated,
         NoChanges = NoOperation,
         None = NoOperation,
-        UpdatedDialog = DialogUpdated
+        UpdatedDialog = DialogUpdated,
+        // names of another version 010 uses
+        Updated = DialogUpdated,
+        UPDATED = DialogUpdated,
+        UP_TO_DATE = NoOperation,
+        NoUpdate = NoOperation,
+        NoChange = NoOperation,
+        NotUpdated = NoOperation,
+        eNone = NoOperation,
+        NoActionRequired = NoOperation,
+        eOk = Ok,
+        GoOn = Ok,
+        eOKSomeFewCorrections = Ok,
+        LoadDialog = ObjectToControls,
+        Data2Dialog = ObjectToControls,
+        DataToDialog = ObjectToControls,
+        Dialog2Data = ControlsToObject,
+        DataFromDialog = ControlsToObject,
+        WRITE_BACK = ControlsToObject,
+        FatalError = Error,
+        PROBLEM_OCCURRED = Error,
+        SettingDialogValuesItemSelection = SelectionChanged,
+        ProcessingUserInput = ControlContentChanged,
+        ActionRequired = Changed,
+        External
     }
 }

@@ -22,6 +22,14 @@ namespace Brivelin.CyGUI.Controls
         InputUnitsOnly,
         // names of another version
         Distance = Length,
-        AbsoluteLength = Length
+        AbsoluteLength = Length,
+        // names of another version 010 uses
+        DOUBLE = Common,
+        Double = Common,
+        Float = Common,
+        Metric = Length,
+        Meter = Length,
+        Lambda = ThermalConductivity,
+        IndicatorMax
 	}
 }

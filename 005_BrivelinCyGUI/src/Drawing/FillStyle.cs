@@ -14,6 +14,8 @@ namespace Brivelin.CyGUI.Drawing
         CustomHatch,
         SecondColor,
         // name of another version 006 uses
-        NoFill = Empty
+        NoFill = Empty,
+        // names of another version 010 uses
+        SOLID = Solid
 	}
 }

@@ -7,6 +7,11 @@ namespace Brivelin.CyGUI.Drawing
 	{
         Left,
         Center,
-        Right
+        Right,
+        // names of another version 010 uses
+        RIGHT = Right,
+        LEFT = Left,
+        CENTER = Center,
+        HALIGN_CENTER = Center
 	}
 }

@@ -15,6 +15,9 @@ namespace Brivelin.CyGUI.Drawing
         // names of other versions the 013 files use, added at the end.
         Thick,
         // name of another version 006 uses
-        CustomeStyle = CustomTemplate
+        CustomeStyle = CustomTemplate,
+        // names of another version 010 uses
+        NONE = Empty,
+        NoLine = Empty
 	}
 }

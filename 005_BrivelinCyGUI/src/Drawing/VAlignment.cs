@@ -7,6 +7,9 @@ namespace Brivelin.CyGUI.Drawing
 	{
         Top,
         Center,
-        Bottom
+        Bottom,
+        // names of another version 010 uses
+        Middle = Center,
+        VALIGN_MIDDLE = Center
 	}
 }

@@ -12,5 +12,7 @@ public enum eBatiNumericValueType
 {
     Nothing,
     Angle,
-    Length
+    Length,
+    // names of another version 010 uses
+    Value = Nothing
 }

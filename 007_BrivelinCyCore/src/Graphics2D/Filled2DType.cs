@@ -10,6 +10,10 @@ namespace Brivelin.CyCore.Graphics2D
 		Poly,
 		Circle,
 		Ellipse,
-		Arc
+		Arc,
+		// names of another version 010 uses
+		Polygon = Poly,
+		RECTANGLE = Rect,
+		Rectangle = Rect
 	}
 }

@@ -17,5 +17,8 @@ namespace Brivelin.CyCore.Settings
 		FUNCTION_NOT_AVAILABLE	= 0x0008,
 		// Named by 002's DocumentViewer.
 		ToolBarOption1		= 0x0010,
+		// names of another version 010 uses
+		Hidden = invisible,
+		Visible = visible
 	}
 }

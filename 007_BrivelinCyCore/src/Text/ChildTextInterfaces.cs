@@ -8,7 +8,10 @@ namespace Brivelin.CyCore.Text
 	/// <summary>
 	/// Summary description for ChildTextLabelType.
 	/// </summary>
-	public enum ChildTextLabelType{ PlainText, BaseLine, RoundBoxItemText, RoundBox, Rect }
+	public enum ChildTextLabelType{ PlainText, BaseLine, RoundBoxItemText, RoundBox, Rect,
+ // names of another version 010 uses
+ Allround = RoundBox
+ }
 
 	/// <summary>
 	/// Bit flags; for example ShowItemText with ShowSeparator gives 0x11.

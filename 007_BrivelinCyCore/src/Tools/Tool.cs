@@ -54,7 +54,13 @@ namespace Brivelin.CyCore.Tools
          Exclusive,
          Nestable,
          // 006's rectangle tool
-         Autoselect
+         Autoselect,
+         // names of another version 010 uses
+         ExclusiveToTopPaneStack = Exclusive,
+         StayOn = Nestable,
+         NoExclusion = Nestable,
+         TOOL_MODELESS_ANY = Nestable,
+         None = Nestable
       }
 
       public enum Result
@@ -68,7 +74,23 @@ namespace Brivelin.CyCore.Tools
 			// names of another version
 			Continue = GoOn,
 			Success = Done,
-			Exception = Abort
+			Exception = Abort,
+			// names of another version 010 uses
+			OnlyDxPrio = GoOn,
+			Running = GoOn,
+			CONTINUE = GoOn,
+			AtLeastOneStep = GoOn,
+			Cancel = Abort,
+			Canceled = Abort,
+			COMPLETED = Done,
+			Finish = Done,
+			Finished = Done,
+			InputFinished = Done,
+			OK = Done,
+			CloseTool = Exit,
+			PointOK = Point,
+			EscapeAndRestart,
+			AcceptAndRestart
       }
 
       [Flags]

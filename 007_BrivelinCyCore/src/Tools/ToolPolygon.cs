@@ -34,7 +34,10 @@ namespace Brivelin.CyCore.Tools
             Open,
             Closed,
             // name of another version 006 uses
-            None
+            None,
+            // names of another version 010 uses
+            Polygon = Closed,
+            PolygonOpen = Open
         }
 
         #endregion

@@ -24,7 +24,11 @@ namespace Brivelin.CyCore.Tools
         public enum RectType
         {
             TwoPoints,
-            ThreePoints
+            ThreePoints,
+            // names of another version 010 uses
+            THREEPOINT_RECTANGLE = ThreePoints,
+            TWOPOINT_RECTANGLE = TwoPoints,
+            Trim
         }
 
         #endregion

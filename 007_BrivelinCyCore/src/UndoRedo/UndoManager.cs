@@ -48,7 +48,11 @@ namespace Brivelin.CyCore.UndoRedo
 			RedoGroup,
 			UndoGroup,
 			// name of another version the 013 files use
-			Active
+			Active,
+			// names of another version 010 uses
+			MODIFIED = Changed,
+			ObjectModified = Changed,
+			bObjModifiedByCommand = Changed
 		}
 		#endregion //UndoType
 

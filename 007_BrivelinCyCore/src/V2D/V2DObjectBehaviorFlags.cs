@@ -95,7 +95,29 @@ namespace Brivelin.CyCore.V2D
 		UnsuitableForDistanceCalculation = None,
 		UnsuitableForMirenboy = None,
 		WorldSystem = None,
-		beNotMovableInHistoryContext = None
+		beNotMovableInHistoryContext = None,
+		// names of another version 010 uses
+		EnableSelection = Selectable,
+		CanBeSelected = Selectable,
+		USER_SELECTABLE = Selectable,
+		CanBeHighlighted = Highlightable,
+		CanBeDeleted = Editable,
+		DELETABLE_BY_USER = Editable,
+		NoSave = DontSaveToSymbol,
+		EnableWorldPostProcessing = None,
+		RedrawOnChangingView = None,
+		RecalcBoundaryOnZoom = None,
+		OtherViewsCannotSelect = None,
+		OtherViewsCannotDelete = None,
+		LockReset = None,
+		CanBeVisibilityControlled = None,
+		DrawFillClearOpenings = None,
+		DrawOutline = None,
+		IsRegenerationCritical = None,
+		LockMove = None,
+		NONE = None,
+		OrphanObj = None,
+		Parent = None
 	}
 
 }

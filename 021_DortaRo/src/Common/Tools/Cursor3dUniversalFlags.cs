@@ -31,5 +31,20 @@ namespace DortaRo.Common.Tools
 		crossWireBox = 0x2000,
 		crossWireBoxWithoutCoordinateSymbol = 0x4000,
 		none = 0,
+		// names of another version 010 uses
+		None = none,
+		Hide = none,
+		ShowMouse = none,
+		Show = none,
+		Show1P = none,
+		ShowLastTransferedPoint = none,
+		LevelCursor = none,
+		ProjectToPlane = none,
+		SnapOff = none,
+		Plane = surfaceUnderCursor,
+		E_CURSOR3DUNIVERSAL_FACE = surfaceUnderCursor,
+		Point = crosswire,
+		E_CURSOR3DUNIVERSAL_POINT = crosswire,
+		ShowCoordinateSystem = crossWireBox
 	}
 }

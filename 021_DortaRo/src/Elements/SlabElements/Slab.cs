@@ -43,7 +43,10 @@ namespace DortaRo.Elements.SlabElements
 		/// changes the meaning of stored values.
 		/// </summary>
 		local_angled,
-		global_verticalmiddle
+		global_verticalmiddle,
+		// names of another version 010 uses
+		SweepDownwards = global_verticalmiddle,
+		sweepBack
 	}
 	#endregion
 }

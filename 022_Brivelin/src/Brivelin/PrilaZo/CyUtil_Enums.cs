@@ -59,7 +59,17 @@ namespace Brivelin.PrilaZo
     ExceptionCaught = 0x4,
     ExceptionThrown = 0x5,
     Error = 0x6,
-    Fatal = 0x7
+    Fatal = 0x7,
+    // names of another version 010 uses
+    SILENT_DEBUG = Debug,
+    LogException = ExceptionCaught,
+    Info = Information,
+    Critical = Fatal,
+    CRITICAL = Fatal,
+    Exception = ExceptionCaught,
+    Exeption = ExceptionCaught,
+    ERROR = Error,
+    eError = Error
   }
 
   /// <summary>

@@ -242,7 +242,10 @@ namespace Brivelin.CyCore.PlugIn
         {
             PopupButton = 0,
             PushButton = 1,
-            CheckButton = 2
+            CheckButton = 2,
+            // names of another version 010 uses
+            Tool = PushButton,
+            Standard = PushButton
         }
 
         public enum ToolStyle : int

@@ -38,7 +38,10 @@ namespace Brivelin.PrilaZo.IO
     Script,
     Language,
     // names of other versions the 013 files use: same-meaning values, the rest added at the end.
-    DXF
+    DXF,
+    // names of another version 010 uses
+    LlFile = ReportTemplate,
+    CyFComponentDefinition
   }
 
   /// <summary>

@@ -26,5 +26,7 @@ namespace Brivelin.MeltaBex.Public
 		// Named by the main program's background menu (008).
 		Sky,
 		None,
+		// names of another version 010 uses
+		Plain = SingleColor
 	}
 }

@@ -28,5 +28,7 @@ namespace Brivelin.MeltaBex.Public
 		Outline,
 		// Named by the main program's display-mode menu (008).
 		Transparent,
+		// names of another version 010 uses
+		Gouraud = GouraudTextured
 	}
 }
