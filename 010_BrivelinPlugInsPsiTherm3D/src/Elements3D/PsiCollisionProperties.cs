@@ -12,6 +12,7 @@ using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Collections;
 
 using Brivelin.PlugIns.PsiTherm3D;
+using Brivelin.CyAEC.Materials;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 {

@@ -17,6 +17,7 @@ using Brivelin.CyAEC;
 using DraraLio.Fem2DHeat.Plot;
 using Brivelin.PlugIns.PsiTherm3D.V2D;
 using Brivelin.PlugIns.PsiTherm3D.Printout;
+using A;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Utils
 {

@@ -18,6 +18,7 @@ using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
 
 using DraraLio.Fem2DHeat.Plot;
+using A;
 
 
 namespace Brivelin.PlugIns.PsiTherm3D.V2D

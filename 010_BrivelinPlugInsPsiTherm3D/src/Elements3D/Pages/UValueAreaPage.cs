@@ -13,6 +13,7 @@ using Brivelin.CyGUI.Base;
 using Brivelin.CyGUI.Controls;
 using Infragistics.Win.Misc;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue;
+using A;
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages
 {
   /// <summary>

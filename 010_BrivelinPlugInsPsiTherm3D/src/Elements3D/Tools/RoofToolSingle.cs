@@ -9,6 +9,7 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.Cursors;
 using Brivelin.CyMath;
+using WindingRule = Brivelin.CyMath.Util.WindingRule;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 {

@@ -21,6 +21,7 @@ using GarmeZo;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
 
 using Application = Brivelin.CyCore.Application;
+using WindingRule = Brivelin.CyMath.Util.WindingRule;
 
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
