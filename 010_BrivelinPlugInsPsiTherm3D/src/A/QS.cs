@@ -17,12 +17,14 @@ namespace A
         private const int NodeOnEdge = 8 | 16;
 
         /// <summary>
-        /// A node of the graph: M is its index in the mesh's coords, xq the positions in et of its
-        /// neighbours, xp whether it lies on a corner or border of the element.
+        /// A node of the graph: M is its index in the mesh's coords, L its own position in et, xq
+        /// the positions in et of its neighbours, xp whether it lies on a corner or border of the
+        /// element.
         /// </summary>
         internal class TS
         {
             public int M;
+            public int L;
             public List<int> xq = new List<int>();
             public bool xp;
         }
@@ -66,6 +68,7 @@ namespace A
                     TS node = new TS();
                     node.M = index;
                     pos = et.Count;
+                    node.L = pos;
                     et.Add(node);
                     positions.Add(index, pos);
                 }

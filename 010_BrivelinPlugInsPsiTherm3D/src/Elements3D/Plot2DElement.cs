@@ -649,7 +649,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 		{
 			get
 			{
-				using (IBasePropertiesEnumerator ienum = this.Properties.GetEnumerator())
+				IBasePropertiesEnumerator ienum = this.Properties.GetEnumerator();
 				{
 					while (ienum.MoveNext())
 					{

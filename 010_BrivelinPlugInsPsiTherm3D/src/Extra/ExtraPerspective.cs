@@ -55,7 +55,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Extra
                     new Vector3(0.0, 0.0, -1.0)
                     );
 
-                transform3D *= Matrix4.RotationX(angle: 0.0, aboutAxis: -1);
+                transform3D *= Matrix4.RotationX(0.0, -1);
 
                 // The slope is applied about X before the azimuth about Z; swapping the order
                 // gives a different view direction.
@@ -146,7 +146,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Extra
             }
             catch (Exception ex1)
             {
-                CyUtil.Logging.Log(processSymbol: null, text: "PsiTherm3D.SectionView.Error.NotCreateSectionView", exception: ex1, loggingType: CyUtil.LoggingType.Info);
+                CyUtil.Logging.Log(sender: null, method: "PsiTherm3D.SectionView.Error.NotCreateSectionView", exception: ex1, logType: CyUtil.LoggingType.Info);
                 return false;
             }
             finally
@@ -154,7 +154,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Extra
                 //----------------
                 if (enableAllViewMans)
                 {
-                    activeView.Document.EnableAllViewMans(merge: true);
+                    activeView.Document.EnableAllViewMans(true);
                 }
             }
         }
@@ -238,7 +238,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Extra
             }
             catch (Exception ex1)
             {
-                CyUtil.Logging.Log(processSymbol: null, text: "PsiTherm3D.SectionView.Error.NotCreateSectionView", exception: ex1, loggingType: CyUtil.LoggingType.Info);
+                CyUtil.Logging.Log(sender: null, method: "PsiTherm3D.SectionView.Error.NotCreateSectionView", exception: ex1, logType: CyUtil.LoggingType.Info);
             }
         }
 

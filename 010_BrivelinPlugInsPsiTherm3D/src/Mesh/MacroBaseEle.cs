@@ -132,10 +132,10 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             {
                 MeshNode node = mesh.coords[i];
 
-                if (!FlagSet.AnyFlagsSet(node.type, NodeOnBoundary))
+                if (!FlagSet.AnyFlagsSet((int)node.type, NodeOnBoundary))
                     node.type |= NodeOnBoundary;
 
-                if (!FlagSet.AnyFlagsSet(node.type, NodeOnCorner))
+                if (!FlagSet.AnyFlagsSet((int)node.type, NodeOnCorner))
                 {
                     foreach (Vector3 cp in poly.Points)
                     {
@@ -149,7 +149,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                     }
                 }
 
-                if (!FlagSet.AnyFlagsSet(node.type, NodeOnCorner))
+                if (!FlagSet.AnyFlagsSet((int)node.type, NodeOnCorner))
                 {
                     if (IsPointOnBorder(node.coord, poly))
                         node.type |= NodeOnBorder;
@@ -1156,7 +1156,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         private static void AddMacroSolid(MeshSuperElement meshEle, List<MacroSolidSurface> faceList, List<MacroBaseEle> cutUpList)
         {
             MacroSolid solid = new MacroSolid(meshEle.SuperEleRef);
-            solid.M();
+            solid.InitiateFaceList();
 
             foreach (MacroSolidSurface _naFace in faceList)
             {
@@ -1165,9 +1165,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                 {
                     indices[i] = _naFace.indexList[i];
                 }
-                solid.M(indices);
+                solid.AddFace(indices);
             }
-            solid.P();
+            solid.TransferListToArray();
             cutUpList.Add(solid);
         }
         /// <summary>
@@ -1376,7 +1376,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         {
             foreach (MacroTetraeder tet in tetraList)
             {
-                if (tet.M(node1, node2, mesh))
+                if (tet.CutsPlaneAtFaceRim(node1, node2, mesh))
                 {
                     return true;
                 }
@@ -1387,7 +1387,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         {
             foreach (MacroTetraeder tet in tetraList)
             {
-                if (tet.M(plane, node1, node2, mesh))
+                if (tet.CutsPlaneAtFaceRim(plane, node1, node2, mesh))
                 {
                     return true;
                 }
@@ -1462,7 +1462,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             foreach (MacroTetraeder tet in tetraList)
             {
 
-                if (tet.M(mesh.coords[node1.M].coord, mesh.coords[node2.M].coord, mesh.coords[node3.M].coord, mesh))
+                if (tet.CutsPlaneAtFaceRim(mesh.coords[node1.M].coord, mesh.coords[node2.M].coord, mesh.coords[node3.M].coord, mesh))
                 {
                     return true;
                 }

@@ -215,7 +215,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         {
           // Only faces that pass mmesh.L are outlined; each is drawn as a closed loop, with the
           // last node joined back to the first.
-          if (mmesh.L(mSolidSurface))
+          if (mmesh.IsOnBoundary(mSolidSurface))
           {
             for (int j = 0; j < mSolidSurface.indexList.Length; j++)
             {
@@ -249,7 +249,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
           // A quick scan so the lists are only built when at least one face qualifies.
           foreach (MacroSolidSurface mhex8Face in mhex8Faces)
           {
-            if (mmesh.L(mhex8Face))
+            if (mmesh.IsOnBoundary(mhex8Face))
             {
               atSuperBoundary = true;
               break;
@@ -262,7 +262,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             int fInd = 0;
             foreach (MacroSolidSurface mhex8Face in mhex8Faces)
             {
-              if (mmesh.L(mhex8Face))
+              if (mmesh.IsOnBoundary(mhex8Face))
               {
                 // The face is located by the midpoint of its diagonal 0-2, with a tolerance of
                 // about 9e-5.

@@ -704,7 +704,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 						MeshNode node = theMesh.coords[index];
 						// Flag 4 is set on face nodes of new elements that belong to another super
 						// element, which is how markNeighbourNodes records shared border nodes.
-						if (!node.parentObject.Equals(sele) && !FlagSet.AnyFlagsSet(node.type, 4))
+						if (!node.parentObject.Equals(sele) && !FlagSet.AnyFlagsSet((int)node.type, 4))
 						{
 							node.type |= 4;
 						}

@@ -214,7 +214,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
             }
             catch (Exception ex1)
             {
-                CyUtil.Logging.Log(processSymbol: null, text: "PsiTherm3D.SectionView.Error.NotCreateSectionView", exception: ex1, loggingType: LoggingType.Info);
+                CyUtil.Logging.Log(sender: null, method: "PsiTherm3D.SectionView.Error.NotCreateSectionView", exception: ex1, loggingType: LoggingType.Info);
             }
         }
 
@@ -293,7 +293,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
                     new Vector3(0.0, 0.0, -1.0)
                     );
 
-                transform3D *= Matrix4.RotationX(angle: 0.0, aboutAxis: -1); // Important
+                transform3D *= Matrix4.RotationX(0.0, -1); // Important
 
                 transform3D *= Matrix4.RotationX(SBrotations.x);
                 transform3D *= Matrix4.RotationY(-SBrotations.y);
@@ -428,7 +428,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
             }
             catch (Exception ex1)
             {
-                CyUtil.Logging.Log(processSymbol: null, text: "PsiTherm3D.SectionView.Error.NotCreateSectionView", exception: ex1, loggingType: LoggingType.Info);
+                CyUtil.Logging.Log(sender: null, method: "PsiTherm3D.SectionView.Error.NotCreateSectionView", exception: ex1, loggingType: LoggingType.Info);
                 return false;
             }
             finally
@@ -437,7 +437,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
                 // already disabled stay that way.
                 if (enableAllViewMans)
                 {
-                    activeView.Document.EnableAllViewMans(merge: true);
+                    activeView.Document.EnableAllViewMans(true);
                 }
             }
         }

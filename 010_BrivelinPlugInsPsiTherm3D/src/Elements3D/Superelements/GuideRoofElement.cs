@@ -62,7 +62,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
         {
             get
             {
-                using (IBasePropertiesEnumerator props = objectProps.GetEnumerator())
+                IBasePropertiesEnumerator props = objectProps.GetEnumerator();
                     while (props.MoveNext())
                         if (props.Current is GuideRoofProperties props1)
                             return props1;
