@@ -4,6 +4,7 @@ using System.Windows.Forms;
 using Infragistics.Win.UltraWinToolbars;
 using Brivelin.CyGUI;
 using Brivelin.CyGUI.Base;
+using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.PlugIn;
 using Brivelin.CyCore.Printing;
@@ -13,17 +14,26 @@ using Brivelin.CyCore.Views;
 namespace Brivelin.CyCore.Tests
 {
     /// <summary>
-    /// The main window's part the core calls (the program's MDIParent is not in the build): views
-    /// are made as the program makes them (a 2D view with its BView2D and View2DProperties); the
-    /// toolbar and menu calls are taken and not shown.
+    /// The main window's part the core calls: an MDI form whose 2D views are made as the program makes them (a 2D
+    /// view with its BView2D and View2DProperties), so the view a tool starts in is the active MDI child; toolbar
+    /// and menu calls are taken and not shown.
     /// </summary>
-    public class TestHost : IMDIParent
+    public class TestHost : Form, IMDIParent
     {
+        public TestHost()
+        {
+            IsMdiContainer = true;
+            ClientSize = new Size(1000, 800);
+            ShowInTaskbar = false;
+        }
+
         public string StatusText { get; set; }
         public string StatusCoord { get; set; }
         public PrintDocument PrintDocument { get; }
         public bool IsApplicationClosing { get; }
-        public UltraToolbarsManager MDIToolBarManager { get; }
+        public UltraToolbarsManager MDIToolBarManager { get; set; }
+        /// <summary>The toolbar setting of each tool (by key) that the main window's setting manager knows.</summary>
+        public readonly System.Collections.Generic.Dictionary<string, eToolBarSetting> ToolbarSettings = new System.Collections.Generic.Dictionary<string, eToolBarSetting>();
         public void UpdateUI() { }
         public void UpdateDocumentUI() { }
         public void UpdateTitleBar() { }
@@ -35,10 +45,10 @@ namespace Brivelin.CyCore.Tests
         public void CategoryEnableTool(Guid guid, bool enable) { }
         public void CategoryVisibleTool(Guid guid, bool visible) { }
         public void CategoryVisibleTool(string toolKey, bool visible) { }
-        public Object CategoryGetToolObject(Guid guid) { return null; }
+        public object CategoryGetToolObject(Guid guid) { return null; }
         public void MainToolbarsManager_ActivatePluginTools(object toolObj) { }
         public void AddTemporaryHowButton(ButtonDescriptor buttonDescriptor) { }
-        public void RemoveTemporaryHowButton(System.Guid guid) { }
+        public void RemoveTemporaryHowButton(Guid guid) { }
         public void UpdateModificationHowButtons(bool updateToolbarsManager) { }
         public void SetSelectionMode(bool updateToolbarsManager) { }
         public void AddPlugInMenuEntry(PlugInMenuEntry menuEntry) { }
@@ -48,9 +58,9 @@ namespace Brivelin.CyCore.Tests
         public void MenuebarAddTool(ApplicationMenubarEntry menubar, Image toolImage, ToolsData toolDescriptor, int position) { }
         public void ToolbarRemoveTool(ApplicationToolbars toolBar, Guid toolGuid) { }
         public void ToolbarEnableTool(ApplicationToolbars toolBar, Guid toolGuid, bool enable) { }
-        public bool FindToolInToolbarSettingMan(ToolBase tb, ref eToolBarSetting setting) { return false; }
+        public bool FindToolInToolbarSettingMan(ToolBase tb, ref eToolBarSetting setting) { return ToolbarSettings.TryGetValue(tb.Key, out setting); }
         public void ShowCatalogPage() { }
-        public void PlugInMenubarAddMenu(Guid menuID, string menuText, System.Drawing.Image menuImage) { }
+        public void PlugInMenubarAddMenu(Guid menuID, string menuText, Image menuImage) { }
         public void PlugInMenubarRemoveMenu(Guid menuID) { }
         public void PlugInMenubarAddMenuEntries(Guid menuID, ImageList entryImages, MenuEntryList menuEntryList) { }
         public void PlugInMenubarRemoveEntry(Guid menuID, Guid menuEntryID) { }
@@ -74,7 +84,7 @@ namespace Brivelin.CyCore.Tests
             ViewMan2D viewMan2D = viewMan as ViewMan2D;
             if (document == null || viewMan2D == null || activeFoil == null)
                 return null;
-            TestView child = new TestView(document, viewMan2D, Guid.NewGuid());
+            TestView child = new TestView(document, viewMan2D, Guid.NewGuid()) { MdiParent = this };
             BasePropertiesCollList props = new BasePropertiesCollList(null, 0);
             View2DProperties properties2d = new View2DProperties(viewMan is ViewManSection);
             properties2d.ObjectName = child.ViewName;
@@ -87,6 +97,8 @@ namespace Brivelin.CyCore.Tests
             document.AddViewMan(viewMan);
             document.Views.Add(child);
             document.AddFoil(view, true);
+            child.Show();
+            child.Activate();
             return child;
         }
 
@@ -95,7 +107,7 @@ namespace Brivelin.CyCore.Tests
             ViewMan2D viewMan2D = viewMan as ViewMan2D;
             if (document == null || viewMan2D == null || viewFoil == null)
                 return null;
-            TestView child = new TestView(document, viewMan2D, viewGuid);
+            TestView child = new TestView(document, viewMan2D, viewGuid) { MdiParent = this };
             if (formProps != null)
                 child.FormProps.FormProps = formProps;
             BFoil actFoil = document.FindBaseObjectByGuid(activeFoilGuid) as BFoil;
@@ -111,7 +123,7 @@ namespace Brivelin.CyCore.Tests
         }
     }
 
-    /// <summary>A 2D view window, not shown.</summary>
+    /// <summary>A 2D view window.</summary>
     public class TestView : Form, IView
     {
         private readonly Guid viewGuid;

@@ -3,7 +3,7 @@ using System.Drawing;
 using System.Linq;
 using System.Reflection;
 using Brivelin.CyCore.Settings;
-using Brivelin.PlugIns.Graphics2D.Tests;
+using Brivelin.CyCore.Tests;
 using Infragistics.Win.UltraWinDataSource;
 using Infragistics.Win.UltraWinToolbars;
 using Xunit;

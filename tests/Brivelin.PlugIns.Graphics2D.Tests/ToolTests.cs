@@ -1,6 +1,7 @@
 using System.Linq;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Graphics2D;
+using Brivelin.CyCore.Tests;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
 using Brivelin.PrilaZo.IO;
