@@ -158,7 +158,7 @@ namespace Brivelin.MeltaBex.Public
 		{
 			try
 			{
-				return CreateMaterial("");
+				return CreateMaterial(A.LN.L(239037));
 			}
 			catch
 			{
