@@ -24,16 +24,24 @@ namespace Brivelin.PlugIns.Diagnostics.Tests
             return (T)owner.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(owner);
         }
 
-        /// <summary>Waits on the scene's base materials: SceneManager.CreateBaseMaterial asks for the factory named ""
-        /// while the base factory's name is a hidden string (its stand-in gives "#239037"), so no base material is made
-        /// and a new AEC document's terrain fails on its material.</summary>
-        [Fact(Skip = "SceneManager.CreateBaseMaterial finds no factory (hidden factory name): a new AEC document fails")]
+        /// <summary>Waits on the scene's geometry nodes: the browser lists the materials whose reference count is above
+        /// zero, and only a geometry node counts a material in; SceneManager.CreateGeometryNode asks for the scene-node
+        /// factory named "" and no file holds a scene-node factory, so the room solid's material stays at zero.</summary>
+        [Fact(Skip = "SceneManager.CreateGeometryNode finds no scene-node factory: no material in use is counted")]
         public void TheMaterialsInUseInADocumentAreListedWithTheirUsers()
         {
             // the core and the AEC library started as the program starts them (here, not as a collection fixture: the
             // other tests of this assembly set the main window and read the log file themselves)
-            using (new AecFixture())
+            ClearMainWindow();
+            using (AecFixture aec = new AecFixture())
+            using (aec.Boxes)
                 ListsTheMaterialsInUse();
+        }
+
+        /// <summary>The core takes its main window once; the tests of this assembly each set their own (in any order).</summary>
+        internal static void ClearMainWindow()
+        {
+            typeof(Application).GetField("s_mdiParent", BindingFlags.Static | BindingFlags.NonPublic).SetValue(null, null);
         }
 
         private static void ListsTheMaterialsInUse()

@@ -29,6 +29,7 @@ namespace Brivelin.PlugIns.Diagnostics.Tests
             host.MDIToolBarManager.Tools.Add(hidden);
             host.ToolbarSettings["save"] = eToolBarSetting.visible;
             host.ToolbarSettings["snap"] = eToolBarSetting.disable_tooltip;
+            DocBrowserTests.ClearMainWindow();
             Brivelin.CyCore.Application.MDIParent = host;
 
             using (ToolShowTest list = new ToolShowTest())
