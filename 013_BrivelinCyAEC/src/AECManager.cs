@@ -723,6 +723,8 @@ namespace Brivelin.CyAEC
         {
             Application.RegisterBasePropertiesObject(new BaseInternalCladdingProperties(false));
             Application.RegisterBasePropertiesObject(new BaseLayoutProperties(typeof(BaseInternalCladding), 0, false));
+            Application.RegisterBasePropertiesObject(new Elements.Floor.BaseFloorProperties(null, false));
+            Application.RegisterBasePropertiesObject(new BaseLayoutProperties(typeof(BaseFloor), 0, false));
 
             Application.RegisterBasePropertiesObject(new RoomProperties());
             Application.RegisterBasePropertiesObject(new RoomLabelProperties());
