@@ -442,6 +442,13 @@ namespace Brivelin.CyGUI.Base
 		{
 			// Handlers run before the veto is read, so a FinishingDialog handler that sets Cancel
 			// keeps the window open.
+			// Mono closes a modal dialog as soon as a button sets its DialogResult, before the
+			// button's Click handler sets the result above; the dialog's own result is taken then.
+			if (finishDialogEventArgs != null && this.Modal && this.DialogResult != DialogResult.None)
+			{
+				finishDialogEventArgs.Cancel = false;
+				finishDialogEventArgs.Result = this.DialogResult;
+			}
 			OnFinishingDialog();
 
 			// Without finish arguments nothing can veto the close, and the dialog always closes.

@@ -67,7 +67,6 @@ namespace Brivelin.CyGUI.Base
         UpdatedDataObject,
         Visualization,
         controlsUpdated,
-        dataUpdated,
         errorDataNull,
         ok,
         DataNotValid = DataInvalid,
@@ -75,6 +74,7 @@ namespace Brivelin.CyGUI.Base
         DialogDataUpdated = DialogUpdated,
         NoChanges = NoOperation,
         None = NoOperation,
-        UpdatedDialog = DialogUpdated
+        UpdatedDialog = DialogUpdated,
+        dataUpdated = DataValidated
     }
 }

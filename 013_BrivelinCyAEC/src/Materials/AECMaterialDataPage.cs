@@ -278,6 +278,12 @@ namespace Brivelin.CyAEC.Materials
 				groupMechanical.Visible = false;
 			}
 
+			// An edit marks the data as changing, so OK reads the controls back (nothing else raises it).
+			foreach (Control control in new Control[] { textName, textToken, comboKindOfUse })
+				control.TextChanged += new EventHandler(base.OnDialogPageChanging);
+			foreach (NumericEditor editor in new NumericEditor[] { numRawDensity, numWeightDensity, numThermalConductivity, numSpecificThermalCapacity, numDiffusionResistanceMin, numDiffusionResistanceMax, numCompressiveStrength, numTensileStrength, numYieldPoint, numElasticModulus, numShearModulus, numPoissonRatio, numTemperatureStrainRatio })
+				editor.ValueChanging += new EventHandler(base.OnDialogPageChanging);
+
 			// Selects the whole name so that typing replaces it at once.
 			textName.SelectAll();
 		}
