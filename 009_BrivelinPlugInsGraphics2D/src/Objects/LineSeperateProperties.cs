@@ -58,19 +58,19 @@ namespace Brivelin.PlugIns.Graphics2D.Objects
 		/// <summary>
 		/// Creates an instance of LineSeperateProperties;
 		/// </summary>
-		public LineSeperateProperties() : base(typeof(LineSeperateProperties))
+		public LineSeperateProperties() : base(typeof(LineSeperateProperties), 0)
 		{}
 		// **********************************************************
 		/// <summary>
 		/// Creates an instance of LineSeperateProperties;
 		/// </summary>
-		public LineSeperateProperties(Type baseObjTyp) : base(baseObjTyp)
+		public LineSeperateProperties(Type baseObjTyp) : base(baseObjTyp, 0)
 		{}
 		// **********************************************************
 		/// <summary>
 		/// Creates an instance of LineSeperateProperties;
 		/// </summary>
-		public LineSeperateProperties(BaseObjectCollList selectedObjects, BaseObjectCollList seperatingObjects) : base(typeof(LineSeperateProperties))
+		public LineSeperateProperties(BaseObjectCollList selectedObjects, BaseObjectCollList seperatingObjects) : base(typeof(LineSeperateProperties), 0)
 		{
 			lines = selectedObjects;
 			seperatingObjs = seperatingObjects;

@@ -146,7 +146,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
                 else
                 {
                     object obj = null;
-                    PlanePN plane = SnapPlanePN(ref obj);
+                    PlanePN plane = SnapPlanePN(out obj);
                     
                     // A click that hits nothing still returns Ok, so the tool keeps running.
                     if (plane == null)
