@@ -12,5 +12,10 @@ public enum eBatiNumericValueType
 {
     Nothing,
     Angle,
-    Length
+    Length,
+    // names of another version (001's scale dialogs): plain numbers and lengths in metres
+    Common = Nothing,
+    None = Nothing,
+    AbsoluteValue = Nothing,
+    GeoLenMeter = Length
 }
