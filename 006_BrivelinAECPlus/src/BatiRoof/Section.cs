@@ -530,9 +530,9 @@ namespace Brivelin.AECPlus.BatiRoof
                 }
                 oppCrease = OppoSection.LastCrease;
                 TemplatePurlin rp = RidgePurlin;
-                if (rp.LocationType == ePurlinLocationType.eStandard)
+                if (rp.LocationType == ePurlinLocationType.eVertical)
                 {
-                    if (rp.Alignment == ePurlinAlignment.eCentre)
+                    if (rp.Alignment == ePurlinAlignment.eMiddle)
                     {
                         // A centred standard ridge purlin sits on the ridge line at the crease
                         // end, offset by half its width.
@@ -679,6 +679,22 @@ namespace Brivelin.AECPlus.BatiRoof
 			mBaseObjectReference = source.mBaseObjectReference;
         }
 
+        /// <summary>
+        /// Points the section's parts at its creases again after the creases were calculated: the
+        /// projection edge at the first crease, the ridge straps at the last, the eaves cap at
+        /// this section. A section without creases is left as it is.
+        /// </summary>
+        public void UpdateCreaseReferences()
+        {
+            if (roofCreases.Count == 0)
+                return;
+            Edge.ParentCrease = roofCreases[0] as Crease;
+            RidgeStraps.ParentCrease = LastCrease;
+            EavesCapCrease.ParentSection = this;
+        }
+
+        internal void YL() { UpdateCreaseReferences(); }
+
         public override void CopyValuesTo(RoofSection destination)
         {
             Section target = destination as Section;
@@ -693,7 +709,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 Crease lastCrease = LastCrease;
 				TemplatePurlin rp = RidgePurlin;
                 double pitchRad = lastCrease.Pitch;
-                if (rp.LocationType == ePurlinLocationType.eStandard)
+                if (rp.LocationType == ePurlinLocationType.eVertical)
                 {
                     return lastCrease.GetHeightAboutWall();
                 }
@@ -803,7 +819,7 @@ namespace Brivelin.AECPlus.BatiRoof
 				// These getters never return null; they create a part with no parent crease when
 				// none exists.
 				if (mEdge == null)
-					mEdge = new ProjectionEdge(null);
+					mEdge = new ProjectionEdge((Crease)null);
 				return mEdge;
 			}
 			set{mEdge = value;}

@@ -378,7 +378,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                             RayXYZArray hitPosAll = new RayXYZArray();
                             // Each hit ray carries the data for one trimmer. The call also fills
                             // the list of hit positions that the jack rafters below use.
-                            foreach (RayXYZ ray in rss.L(rafterCrease, bl, anh, hitPosAll).Rays)
+                            foreach (RayXYZ ray in rss.CollectUnmatchedRafters(rafterCrease, bl, anh, hitPosAll).Rays)
                             {
                                 RafterPlacement il = ray.Tag as RafterPlacement;
                                 BaseNcBeamProperties trimmerProps = new BaseNcBeamProperties(il.Rafter.BeamProperties, il.Node);
@@ -463,7 +463,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                     {
                         double levelz = (masterCrease.FindParent(typeof(BaseRoofShape)) as BaseRoofShape).GetLevelZ();
 
-                        GarmeZoEdge edge = rSurface.RoofSurface.FindEdge(C1Surface.C1Plane.eLeft);
+                        GarmeZoEdge edge = rSurface.RoofSurface.FindEdge(GarmeZoEdgeInfo.S1S5);
                         Matrix34 masterMatrix = masterCrease.GetGlobalMatrix();
                         Matrix34 invert = Matrix34.Invert(masterMatrix);
                         Line3 line = new Line3(edge, edge.P2);

@@ -488,7 +488,7 @@ namespace Brivelin.AECPlus.Elements.Beams
 
 								// Potential Chimney
 								BaseObjectCollList chimList = null;
-								bRS.GetCustomChimneyList(ref chimList);
+								bRS.CollectChimneys(ref chimList);
 								if (chimList != null && chimList.Count > 0)
 								{
 									IIBaseObjectEnumerator iChimEnum = chimList.GetEnumerator();
@@ -541,6 +541,18 @@ namespace Brivelin.AECPlus.Elements.Beams
 			catch (Exception e)
 			{
 				Logging.Log(this, e.StackTrace, LoggingType.Error);
+			}
+		}
+
+		/// <summary>
+		/// The roof edge the joint runs along resolves to the joint's node, as a valley board's
+		/// edges resolve to the board's.
+		/// </summary>
+		internal void CreateTrimmerGeometry(GarmeZo.GarmeZoEdge edge)
+		{
+			if (edge != null && edge.Info != null)
+			{
+				edge.Info.NcComponent = this.Bough;
 			}
 		}
 

@@ -177,7 +177,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 				baseDormer.ParentSection = firstSection.SectionProperties.Data;
 
                 // Einbinden des Gauben in die Section
-				firstSection.AddChildElement(baseDormer);
+				firstSection.AddChildElement(baseDormer, false);
 
 				DormerShapeProperties dsp = (baseDormer.DormerProperties as DormerShapeProperties);
 				if (dsp != null)
@@ -235,7 +235,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 				aRoof.ConstructSolidGeometryEx(false, false);
 
 
-				using (ISolidEnumerator L_enum = (aRoof as BConstructionalElement).Solids.GetEnumerator())
+				ISolidEnumerator L_enum = (aRoof as BConstructionalElement).Solids.GetEnumerator();
 				{
 					while (L_enum.MoveNext())
 					{

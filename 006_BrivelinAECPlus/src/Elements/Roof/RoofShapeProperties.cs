@@ -143,7 +143,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             BaseRoofShape roof = theRoofBuffer;
             if (roof != null)
             {
-                roof.ApplyData(this);
+                roof.ApplyDataToRoofShape(this);
             }
         }
         /// <summary>
@@ -158,7 +158,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             if (null != roof)
             {
                 //apply all current data
-                roof.ApplyData(this);
+                roof.ApplyDataToRoofShape(this);
                 // Sections are cleared and refilled from the buffer's children, so the preview
                 // reflects the live sections instead of the copied ones.
                 RoofStyleProperties rprops = new RoofStyleProperties(this);
@@ -200,7 +200,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 BaseRoofShape broofShape = theRoofBuffer;
                 if (broofShape != null)
                 {
-                    broofShape.ApplyData(this);
+                    broofShape.ApplyDataToRoofShape(this);
                     //apply all current data
                     RoofStyleProperties rprops = roof.RoofProps as RoofStyleProperties;
                     rprops.RoofSections.Clear();
@@ -253,7 +253,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             {
                 if (this.Preview3D != null)
                 {
-                    switch (eventArgs.EventType)
+                    switch (eventArgs.Reason)
                     {
                         default:
                             if (this.PreviewObject == null)
@@ -299,7 +299,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
         public override bool WriteDefaults(CyDialogDefaultsEventArgs eventArgs)
         {
-            AECEvents.FireOnInsertBaseObject(this, new AECEventArgs(eventArgs.CurrentPage, eAECEventArgsDescription.eCheckObjectType));
+            AECEvents.FireOnInsertBaseObject(this, new AECEventArgs(eventArgs.DialogPage, eAECEventArgsDescription.eCheckObjectType));
             bool result = base.WriteDefaults(eventArgs);
             CyConfigCategory cat = eventArgs.ConfigCategory;
             return result;
@@ -331,6 +331,16 @@ namespace Brivelin.AECPlus.Elements.Roof
         private bool isFreeTimberWork ;
 
         private int isMergeGroupElement = 0;
+
+        /// <summary>
+        /// Flags of IsMergeGroupElement: Cutter marks a roof of a merge group that only cuts the
+        /// others and adds no solid of its own.
+        /// </summary>
+        [Flags]
+        public enum IsMGEFlags
+        {
+            Cutter = 1
+        }
 
         public int IsMergeGroupElement { get { return isMergeGroupElement; } set { isMergeGroupElement = value; } }
 

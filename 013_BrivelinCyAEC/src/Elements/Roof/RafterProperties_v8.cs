@@ -50,7 +50,12 @@ namespace Brivelin.CyAEC.Elements.Roof
 		eOldLayoutComType3 =	12,
 		eOldLayoutComType4 = 13,
 		eOldLayoutComType5 = 14,
-		eNothing = eNoCut
+		eNothing = eNoCut,
+		// name of another version (006's Crease: the cut at the user's cut angle)
+		eNormalToCrease = 15,
+		// names of another version (006's timber structure)
+		DoubleRoofCut = 16,
+		Crease = 17
 	}
 	#endregion  Enumeration eRafterCutType
 	//---------------------------------------------------------------------
