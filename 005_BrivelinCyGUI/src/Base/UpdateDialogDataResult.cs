@@ -67,7 +67,6 @@ namespace Brivelin.CyGUI.Base
         UpdatedDataObject,
         Visualization,
         controlsUpdated,
-        dataUpdated,
         errorDataNull,
         ok,
         DataNotValid = DataInvalid,
@@ -76,6 +75,7 @@ namespace Brivelin.CyGUI.Base
         NoChanges = NoOperation,
         None = NoOperation,
         UpdatedDialog = DialogUpdated,
+        dataUpdated = DataValidated,
         // names of another version 010 uses
         Updated = DialogUpdated,
         UPDATED = DialogUpdated,
