@@ -34,6 +34,8 @@ namespace Infragistics.Win.Misc
     public class UltraLabel : Label
     {
         public Appearance Appearance { get; set; } = new Appearance();
+        /// <summary>Kept as given; the stand-in draws the label's own border.</summary>
+        public UIElementBorderStyle BorderStyleInner { get; set; }
         public bool WrapText { get; set; }
     }
 

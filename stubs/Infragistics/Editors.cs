@@ -43,6 +43,10 @@ namespace Infragistics.Win.UltraWinEditors
         public void BeginInit() { }
         public void EndInit() { }
         public Appearance Appearance { get; set; } = new Appearance();
+        /// <summary>Kept as given; the check box looks the same checked or not.</summary>
+        public Appearance CheckedAppearance { get; set; } = new Appearance();
+        /// <summary>The check box's own back colour.</summary>
+        public System.Drawing.Color BackColorInternal { get { return BackColor; } set { BackColor = value; } }
         public DefaultableBoolean UseOsThemes { get; set; }
     }
 
@@ -180,6 +184,8 @@ namespace Infragistics.Win.UltraWinEditors
         public void EndInit() { Rebuild(); }
         public ValueListItemsCollection Items { get; }
         public int ItemSpacingHorizontal { get; set; }
+        /// <summary>Kept as given; the options are drawn as plain radio buttons.</summary>
+        public DefaultableBoolean UseFlatMode { get; set; }
         public int ItemSpacingVertical { get; set; }
         public int TextIndentation { get; set; }
         public Color BackColorInternal { get { return BackColor; } set { BackColor = value; } }

@@ -23,6 +23,8 @@ namespace Infragistics.Win.Misc
         public bool UseAppStyling { get; set; }
         public Appearance ContentAreaAppearance { get; set; } = new Appearance();
         public Appearance HeaderAppearance { get; set; } = new Appearance();
+        /// <summary>Kept as given; the plain frame is drawn.</summary>
+        public UIElementBorderStyle HeaderBorderStyle { get; set; }
         /// <summary>The group box's own back colour.</summary>
         public System.Drawing.Color BackColorInternal { get { return BackColor; } set { BackColor = value; } }
     }

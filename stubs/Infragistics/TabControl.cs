@@ -16,7 +16,7 @@ namespace Infragistics.Win.UltraWinTabs
 namespace Infragistics.Win.UltraWinTabControl
 {
     public enum ViewStyle { Default, Standard, Office2003, Office2007, VisualStudio2005, VisualStudio2008, VisualStudio2012 }
-    public enum UltraTabControlStyle { Default, Flat, PropertyPage, VisualStudio2005, Wizard, Office2007Ribbon }
+    public enum UltraTabControlStyle { Default, Flat, PropertyPage, VisualStudio2005, Wizard, Office2007Ribbon, VisualStudio }
 
     public class Margins
     {
@@ -115,6 +115,11 @@ namespace Infragistics.Win.UltraWinTabControl
         public DefaultableBoolean ShowButtonSeparators { get; set; }
         public UltraWinTabs.ScrollArrowStyle ScrollArrowStyle { get; set; }
         public UltraWinTabs.ScrollButtonTypes ScrollButtonTypes { get; set; }
+        /// <summary>Kept as given; the standard tab strip is drawn.</summary>
+        public UIElementButtonStyle ScrollButtonStyle { get; set; }
+        public DefaultableBoolean ShowPartialTabs { get; set; }
+        public DefaultableBoolean ShowTabListButton { get; set; }
+        public DefaultableBoolean UseFlatMode { get; set; }
         public event SelectedTabChangedEventHandler SelectedTabChanged;
         public event SelectedTabChangingEventHandler SelectedTabChanging;
         public event ActiveTabChangedEventHandler ActiveTabChanged;

@@ -40,6 +40,7 @@ namespace Infragistics.Win
         public HAlign TextHAlign { get; set; }
         public string TextHAlignAsString { get { return TextHAlign.ToString(); } set { TextHAlign = (HAlign)Enum.Parse(typeof(HAlign), value); } }
         public VAlign TextVAlign { get; set; }
+        public string TextVAlignAsString { get { return TextVAlign.ToString(); } set { TextVAlign = (VAlign)Enum.Parse(typeof(VAlign), value); } }
         public HAlign ImageHAlign { get; set; }
         public VAlign ImageVAlign { get; set; }
         public GradientStyle BackGradientStyle { get; set; }
