@@ -695,9 +695,9 @@ namespace Brivelin.PlugIns.PsiTherm3D
         #region Document- and Viewdependend actives Tools        
         private void TuneOtherViewDependTools(bool enabled, bool geoView)
         {
-            for (int i = 0; i < o.CategoryTools.Count; i++)
+            for (int i = 0; i < CategorieData.CategoryTools.Count; i++)
             {
-                ToolsData td = o.CategoryTools[i];
+                ToolsData td = CategorieData.CategoryTools[i];
                 // td is checked for null before enabling, but the visibility calls below use
                 // td.ToolID without that check.
                 if (td != null)
@@ -709,10 +709,10 @@ namespace Brivelin.PlugIns.PsiTherm3D
                     Application.MDIParent.CategoryVisibleTool(td.ToolID, true);
                 } else
                 {
-                    // Tools in ca are always shown while enabled. Other tools are shown for a geo
-                    // view only if they are in bz, and for any other view only if they are not in
-                    // bz.
-                    if (ca.Contains(td))
+                    // The detail tools are always shown while enabled. Other tools are shown for a
+                    // geo view only if they are print tools, and for any other view only if they
+                    // are not.
+                    if (DetailToolsList.Contains(td))
                     {
                            Application.MDIParent.CategoryVisibleTool(td.ToolID, true);
                     }
@@ -720,10 +720,10 @@ namespace Brivelin.PlugIns.PsiTherm3D
                     {
                         if (geoView)
                         {
-                        Application.MDIParent.CategoryVisibleTool(td.ToolID, bz.Contains(td));
+                        Application.MDIParent.CategoryVisibleTool(td.ToolID, PrintToolsList.Contains(td));
                         }else
                         {
-                            Application.MDIParent.CategoryVisibleTool(td.ToolID, !bz.Contains(td));
+                            Application.MDIParent.CategoryVisibleTool(td.ToolID, !PrintToolsList.Contains(td));
                         }
                     }
                 }      

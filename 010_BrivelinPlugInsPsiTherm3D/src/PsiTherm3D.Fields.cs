@@ -36,6 +36,16 @@ namespace Brivelin.PlugIns.PsiTherm3D
         private bool bw;
         /// <summary>Demo time.</summary>
         private int tm;
+        /// <summary>The licence data string was found and read once this session (LicensingCheck).</summary>
+        private bool cc;
+        /// <summary>The host's plug-in data string (LicensingCheck).</summary>
+        private string v;
+        /// <summary>The marker composed by LicensingCheck when the data string holds it.</summary>
+        private string w;
+        /// <summary>1 for a student or special licence, else 0 (the licence check).</summary>
+        private static long t;
+        /// <summary>The printout type chosen last, offered as the preselection.</summary>
+        private int ZR;
         /// <summary>The plug-in's main control (calculation options panel).</summary>
         private static PsiTherm3DMainCrtl bu;
 
