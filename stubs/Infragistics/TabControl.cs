@@ -112,7 +112,7 @@ namespace Infragistics.Win.UltraWinTabControl
         public Appearance CloseButtonAppearance { get; set; } = new Appearance();
         public bool UseAppStyling { get; set; }
         public Margins TabPageMargins { get; } = new Margins();
-        public DefaultableBoolean ShowButtonSeparators { get; set; }
+        public bool ShowButtonSeparators { get; set; }
         public UltraWinTabs.ScrollArrowStyle ScrollArrowStyle { get; set; }
         public UltraWinTabs.ScrollButtonTypes ScrollButtonTypes { get; set; }
         /// <summary>Kept as given; the standard tab strip is drawn.</summary>

@@ -723,7 +723,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 			if (baseObjects == null)
 				return null;
 
-			using (IIBaseObjectEnumerator ienum = baseObjects.GetEnumerator())
+			IIBaseObjectEnumerator ienum = baseObjects.GetEnumerator();
 			{
 				while(ienum.MoveNext())
 				{

@@ -181,7 +181,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
                     Poly2 poly2 = new Poly2();
                     foreach (Vector3 point in contour.Points)
                     {
-                        m_ViewMat.MultPoint(point, transformed);
+                        transformed = m_ViewMat.MultPoint(point);
                         poly2.Points.Add(new Vector2(transformed.x, transformed.y));
                     }
                     poly2Ex.Contours.Add(poly2);

@@ -16,6 +16,7 @@ using Brivelin.CyMath.Geo2D;
 
 using Brivelin.CyCore.Collections;
 
+using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Collections;
 using Brivelin.MeltaBex.Public;
 

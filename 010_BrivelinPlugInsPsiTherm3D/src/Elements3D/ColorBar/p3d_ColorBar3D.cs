@@ -694,7 +694,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
                 // matching the points the cursor receives.
                 rect.Transform(man.Transform);
 
-                IVector3Enumerator vec3E = this.ToggleOffsets.GetEnumerator();
+                System.Collections.Generic.IEnumerator<Vector3> vec3E = this.ToggleOffsets.GetEnumerator();
                 while (vec3E.MoveNext())
                 {
                     vec3E.Current.Transform(man.Transform);

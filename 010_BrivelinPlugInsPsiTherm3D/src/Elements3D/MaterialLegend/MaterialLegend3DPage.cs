@@ -160,7 +160,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
       // 
       resources.ApplyResources(appearance6, "appearance6");
       resources.ApplyResources(appearance6.FontData, "appearance6.FontData");
-      appearance6.ForceApplyResources = global::Brivelin.PlugIns.PsiTherm3D.A.CLL.L(31090);
+      appearance6.ForceApplyResources = global::A.CLL.L(31090);
       this.lambdaColumnWidthLabel.Appearance = appearance6;
       resources.ApplyResources(this.lambdaColumnWidthLabel, "T");
       this.lambdaColumnWidthLabel.Name = "T";
@@ -181,7 +181,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
       appearance7.BackColor = System.Drawing.Color.Transparent;
       resources.ApplyResources(appearance7, "appearance7");
       resources.ApplyResources(appearance7.FontData, "appearance7.FontData");
-      appearance7.ForceApplyResources = global::Brivelin.PlugIns.PsiTherm3D.A.CLL.L(48758);
+      appearance7.ForceApplyResources = global::A.CLL.L(48758);
       this.materialColumnWidthLabel.Appearance = appearance7;
       resources.ApplyResources(this.materialColumnWidthLabel, "P");
       this.materialColumnWidthLabel.Name = "P";

@@ -113,7 +113,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                 // the next call rebuilds it from the current solids.
                 IGroupNode node = SceneManager.CreateGroupNode();
                 node.GUID = ObjectGuid;
-                using (ISolidEnumerator solidEnum = Solids.GetEnumerator())
+                ISolidEnumerator solidEnum = Solids.GetEnumerator();
                     while (solidEnum.MoveNext())
                     {
                         ISceneNode solidNode = solidEnum.Current.VisualizationObject(VisualizationMaterials);
@@ -143,7 +143,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                 // cache.
                 visualizationObject.Lines3D.Clear();
                 Color4 color = new Color4(colGrid);
-                using (ILine3Enumerator ln3Enum = gridLines.GetEnumerator())
+                using (System.Collections.Generic.IEnumerator<Line3> ln3Enum = gridLines.GetEnumerator())
                     while (ln3Enum.MoveNext())
                     {
                         Line3 ln3 = ln3Enum.Current;
@@ -184,13 +184,13 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                     // solids.
                     if (roof.ComputeRoof())
                     {
-                        using (IPoly3Enumerator roofEnum = roof.GetRoofPolygons().GetEnumerator())
+                        IPoly3Enumerator roofEnum = roof.GetRoofPolygons().GetEnumerator();
                             while (roofEnum.MoveNext())
                             {
                                 Poly3 roofPoly3 = roofEnum.Current;
                                 Plane pln = roofPoly3.GetPolygonPlane();
                                 Line3List edges = roofPoly3.GetEdges();
-                                using (ILine3Enumerator ln3Enum = edges.GetEnumerator())
+                                using (System.Collections.Generic.IEnumerator<Line3> ln3Enum = edges.GetEnumerator())
                                     while (ln3Enum.MoveNext())
                                         ln3Enum.Current.Tag = pln;
                                 gridLines.AddRange(edges);
@@ -237,7 +237,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                 // not fall back to the base representation.
                 if (viewMan is ViewManTopView topView)
                 {
-                    using (ILine3Enumerator ln3Enum = gridLines.GetEnumerator())
+                    using (System.Collections.Generic.IEnumerator<Line3> ln3Enum = gridLines.GetEnumerator())
                         while (ln3Enum.MoveNext())
                         {
                             Line3 ln3 = ln3Enum.Current;

@@ -173,7 +173,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.MathTools.VisibleSurfaceDetection
 			IPoly3Enumerator contourEnumerator = polygon.Contours.GetEnumerator();
 			while (contourEnumerator.MoveNext())
 			{
-				IVector3Enumerator pointEnumerator = contourEnumerator.Current.Points.GetEnumerator();
+				System.Collections.Generic.IEnumerator<Vector3> pointEnumerator = contourEnumerator.Current.Points.GetEnumerator();
 				while (pointEnumerator.MoveNext())
 				{
 
