@@ -94,7 +94,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				// An existing box blocks insertion; the user is told instead.
 				if (bef != null)
 				{
-					DialogResult dr = MessageBox.Show(ResourceHelper.GetString("invalid_box_outline"), bef.GetTypeName());
+					DialogResult dr = MessageBox.Show(ResourceHelper.GetString("invalid_box_outline"), bef.GetTypeName(TypeNameCase.Singular));
 					return false;
 				}
 				bool viewSpecific = vm.PrefersViewSpecific;

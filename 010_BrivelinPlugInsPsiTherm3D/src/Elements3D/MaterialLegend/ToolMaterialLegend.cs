@@ -144,7 +144,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
                 MaterialLegend3DElement mll = MaterialLegend3DElement.Find( viewFoil );
                 if( mll != null )
                 {
-                    DialogResult res = MessageBox.Show( ResourceHelper.GetString( "MaterialLegend" ), mll.GetTypeName() );
+                    DialogResult res = MessageBox.Show( ResourceHelper.GetString( "MaterialLegend" ), mll.GetTypeName(TypeNameCase.Singular) );
                     return;
                 }
 

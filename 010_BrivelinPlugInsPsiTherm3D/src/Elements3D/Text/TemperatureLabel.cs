@@ -33,7 +33,7 @@ public class TemperatureLabel : BChildText
 	/// <param name="view">The view in which this object should be viewable</param>
 	public TemperatureLabel(Document doc, BaseObject parentObject, IView view, bool viewSpecific, TextProperties properties,
 		TemperatureLabelProperties labelProperties, Vector3 pos, Vector3 posC)
-		: base(doc, parentObject, view, viewSpecific, properties, true, null)
+		: base(doc, parentObject, view, viewSpecific, properties, true, null, 0, 0)
 	{
 		this.posC = posC;
 		attachmentPoints = new Poly3();

@@ -39,7 +39,7 @@ public class TemperatureLabelProperties : BaseProperties, ICyDialogPageProvider,
 	bool autoTemp = true;
 	// Constructors
 	// construct a new LabelProperties object with some default values
-	public TemperatureLabelProperties() : base(typeof(TemperatureLabel))
+	public TemperatureLabelProperties() : base(typeof(TemperatureLabel), 0)
 	{
 		itemText = String.Empty;
 		// new label type
