@@ -37,6 +37,7 @@ using System.Diagnostics;
 using Brivelin.CyMath;
 using Brivelin.MeltaBex;
 using System.Runtime.InteropServices;
+using Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue;
 
 namespace Brivelin.PlugIns.PsiTherm3D
 {

@@ -27,6 +27,7 @@ using Brivelin.PlugIns.PsiTherm3D.Views;
 
 using Brivelin.PrilaZo.Win32;
 using Application = Brivelin.CyCore.Application;
+using DortaRo.Elements.MoveAndCopy;
 
 
 namespace Brivelin.PlugIns.PsiTherm3D

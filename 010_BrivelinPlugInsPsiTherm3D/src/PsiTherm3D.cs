@@ -10,6 +10,7 @@ using Brivelin.DalraVel;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Win32;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;
+using Brivelin.CyCore.Collections;
 
 namespace Brivelin.PlugIns.PsiTherm3D
 {

@@ -7,6 +7,7 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyAEC.Elements;
 using Brivelin.PrilaZo;
+using DortaRo.Common.Tools;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue
 {
