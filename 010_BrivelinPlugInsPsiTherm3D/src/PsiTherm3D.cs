@@ -215,7 +215,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				int bT = 0;
 				// Each boundary kind gets a BoundaryPropertries3D carrying its BoundaryType and a
 				// BoundarySlabProperties at the same index.
-				Elements3D.Boundarys.BoundaryPropertries3D BSlabPropsAutoInside = new Elements3D.Boundarys.BoundaryPropertries3D(typeof(Elements3D.Boundarys.BoundarySlabElement), bT,  Elements3D.Boundarys.BoundaryType.inside);
+				Elements3D.Boundarys.BoundaryPropertries3D BSlabPropsAutoInside = new Elements3D.Boundarys.BoundaryPropertries3D(typeof(Elements3D.Boundarys.BoundarySlabElement), bT,  BoundaryType.inside);
 				plugInHost.RegisterBasePropertiesObject(BSlabPropsAutoInside);
 
 
@@ -223,7 +223,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				plugInHost.RegisterBasePropertiesObject(BSlabPropsInside);
 
 				bT = 1;
-				Elements3D.Boundarys.BoundaryPropertries3D BSlabPropsAutoOutside = new Elements3D.Boundarys.BoundaryPropertries3D(typeof(Elements3D.Boundarys.BoundarySlabElement), bT,  Elements3D.Boundarys.BoundaryType.outside);
+				Elements3D.Boundarys.BoundaryPropertries3D BSlabPropsAutoOutside = new Elements3D.Boundarys.BoundaryPropertries3D(typeof(Elements3D.Boundarys.BoundarySlabElement), bT,  BoundaryType.outside);
 				plugInHost.RegisterBasePropertiesObject(BSlabPropsAutoOutside);
 
 
@@ -233,7 +233,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 
 
 				bT = 2;
-				Elements3D.Boundarys.BoundaryPropertries3D BSlabPropsInsideFree = new Elements3D.Boundarys.BoundaryPropertries3D(typeof(Elements3D.Boundarys.BoundarySlabElement), bT,  Elements3D.Boundarys.BoundaryType.free);
+				Elements3D.Boundarys.BoundaryPropertries3D BSlabPropsInsideFree = new Elements3D.Boundarys.BoundaryPropertries3D(typeof(Elements3D.Boundarys.BoundarySlabElement), bT,  BoundaryType.free);
 				plugInHost.RegisterBasePropertiesObject(BSlabPropsInsideFree);
 
 

@@ -663,7 +663,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                 {
                     Plane facePlane = otherFace.GetPlane(mesh);
                     if (facePlane == null) continue;
-                    if (!IsSimilarPlanes(plane, facePlane))
+                    if (!IsSamePlane(plane, facePlane))
                         continue;
                     for (int i = 0; i < face.indexList.Length; i++)
                     {
@@ -703,7 +703,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                 {
                     Plane facePlane = otherFace.GetPlane(mesh);
                     if (facePlane == null) continue;
-                    if (!IsSimilarPlanes(plane, facePlane))
+                    if (!IsSamePlane(plane, facePlane))
                         continue;
                     for (int k = 0; k < otherFace.indexList.Length; k++)
                     {
@@ -766,7 +766,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                                 }
                             }
                             if (countSameNodes != face.indexList.Length)
-                                if (IsSimilarPlanes(plane, facePlane))
+                                if (IsSamePlane(plane, facePlane))
                                     //function for transition
                                     return new CS(otherFace, P1, P2, k, i);
                         }
@@ -789,7 +789,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                 {
                     if (face.Equals(otherFace)) continue;
                     Plane facePlane = otherFace.GetPlane(mesh);
-                    if (IsSimilarPlanes(plane, facePlane))
+                    if (IsSamePlane(plane, facePlane))
                     {
                         for (int i = 0; i < face.indexList.Length; i++)
                         {
