@@ -241,7 +241,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
                 PsiDetail3DElement detailElem = PsiDetail3DElement.GetParentFromPlotElement(this);
                 if (detailElem == null) return;
 
-                PlotElementList plElem = pe.YL(viewMan);
+                PlotElementList plElem = pe.OwnPlotForViewManager(viewMan);
                 if (plElem != null)
                 {
                     // Isotherms are computed on the first draw, using the current step distance.

@@ -242,7 +242,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
                 // separately by DrawIsotherms.
                 if (!pe.Plot2DProps.DrawFEMElements) return;
 
-                PlotElementList plElem = pe.YL(viewMan);
+                PlotElementList plElem = pe.OwnPlotForViewManager(viewMan);
                 if (plElem != null)
                 {
                     // Only mesh lines are drawn: no fill and no isotherms. The isotherms are drawn

@@ -196,7 +196,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
             PlotElementList plotPaint = plel.OwnPlot;
             if (plotPaint == null && plel != null)
             {
-                plotPaint = plel.YL(visu);
+                plotPaint = plel.OwnPlotForViewManager(visu);
             }
             if (plotPaint == null)
             {
