@@ -357,7 +357,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
             List<Boundary3DItem> boundary3DitemList = (List<Boundary3DItem>)null;
             // The result list follows the calculation type; when the matching result or its list
             // is missing, the list stays null and the placeholder note is drawn instead of rows.
-            if (detail3Ds.DetailProps.CalcType == CalculationType.PsiValue)
+            if (detail3Ds.DetailProps.CalcType == ePsiTherm3DTypeOfCalculation.psiValue)
             {
                 if (detail3Ds.ResultsPsiCalc != null && detail3Ds.ResultsPsiCalc.BoundaryListPsiValues != null)
                     boundary3DitemList = detail3Ds.ResultsPsiCalc.BoundaryListPsiValues;
@@ -434,7 +434,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
                         PsiTherm3DUtils.InsertTextObj(this, viewMan, textProp3, new Vector3(xCoordinates[2], num3, 0.0), legendProps.TextSize, legendProps.TemperatureWidth);
                         // The surface resistance shown depends on the calculation type, matching
                         // the result list chosen above.
-                        double num5 = detail3Ds.DetailProps.CalcType == CalculationType.PsiValue ? boundarys.psiRs : boundarys.fRs;
+                        double num5 = detail3Ds.DetailProps.CalcType == ePsiTherm3DTypeOfCalculation.psiValue ? boundarys.psiRs : boundarys.fRs;
                         TextProperties textProp4 = PsiTherm3DUtils.CreateTextProperty<BoundaryLegend3DElement>(legendProps.TextSize, string.Format(string1, (object)num5), HAlignment.Right);
                         PsiTherm3DUtils.InsertTextObj(this, viewMan, textProp4, new Vector3(xCoordinates[3], num3, 0.0), legendProps.TextSize, legendProps.HeatResistanceWidth);
                         TextProperties textProp5 = PsiTherm3DUtils.CreateTextProperty<BoundaryLegend3DElement>(legendProps.TextSize, string.Format(string1, (object)boundary3Ditem.Area), HAlignment.Right);

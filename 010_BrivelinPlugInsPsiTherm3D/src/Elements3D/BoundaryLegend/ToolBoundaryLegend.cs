@@ -61,7 +61,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
 			int count = 0;
 			if (dt.DetailProps != null)
 			{
-				if (dt.DetailProps.CalcType == ECalcType.Psi)
+				if (dt.DetailProps.CalcType == ePsiTherm3DTypeOfCalculation.psiValue)
 				{
 					if (dt.ResultsPsiCalc != null)
 					{
