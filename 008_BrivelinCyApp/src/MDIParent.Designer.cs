@@ -42,6 +42,7 @@ namespace Brivelin.CyApp
 		private const string cTOOLBARNAME_SCHEMA_OPERATION = "cTOOLBARNAME_SCHEMA_OPERATION";
 		private const string cTOOLBARNAME_DIMENSION = "cTOOLBARNAME_DIMENSION";
 		private const string cTOOLBARNAME_PLUGIN_MENUS = "cTOOLBARNAME_PLUGIN_MENUS";
+		private const string cTOOLBARNAME_STANDARD = "cTOOLBARNAME_STANDARD";
 		private const string cTOOLNAME_SNAP_OBJECT = "cTOOLNAME_SNAP_OBJECT";
 		private const string cTOOLNAME_SNAP_POPUP_MENU = "cTOOLNAME_SNAP_POPUP_MENU";
 		private const string cTOOLNAME_PROP_COMBOBOX = "cTOOLNAME_PROP_COMBOBOX";
@@ -192,6 +193,7 @@ namespace Brivelin.CyApp
 
 			this.bt = NewToolbar(cTOOLBARNAME_MENU, 0);
 			this.bt.IsMainMenuBar = true;
+			UltraToolbar standard = NewToolbar(cTOOLBARNAME_STANDARD, 1);
 			this.bz = NewToolbar(cTOOLBARNAME_MAIN, 1);
 			this.bu = NewToolbar(cTOOLBARNAME_VIEW_CONTROL, 1);
 			this.bw = NewToolbar(cTOOLBARNAME_3D, 1);
@@ -279,7 +281,8 @@ namespace Brivelin.CyApp
 			PopupMenuTool help = Popup(6296, this.bt);
 			Add(help, Button(6142), Button(6165), Button(6184), Button(6201));
 
-			// main toolbar and the sub-tools it shows for the active tool (hidden until then)
+			// the standard toolbar (new, open, save, print, edit, undo and redo lists, zoom), and the
+			// main toolbar with the sub-tools it shows for the active tool (UpdateUI hides them all)
 			PopupControlContainerTool undo = new PopupControlContainerTool(Util.LocalSVRM(Util.UNDO_BUTTON_ID));
 			undo.SharedProps.Caption = ResourceHelper.GetString(Util.UNDO_BUTTON_ID);
 			undo.Control = this.mGroupBox1;
@@ -288,7 +291,7 @@ namespace Brivelin.CyApp
 			redo.SharedProps.Caption = ResourceHelper.GetString(A.MR.L(8508));
 			redo.Control = this.mGroupBox2;
 			this.MainToolbarsManager.Tools.Add(redo);
-			Add(this.bz, Button(6048), Button(6039), Button(9242), Button(9352), Button(6278), undo, Button(6287), redo,
+			Add(standard, Button(6048), Button(6039), Button(9242), Button(9352), Button(6278), undo, Button(6287), redo,
 				Button(9405), Button(9412), Button(9421), Button(9432), Button(9496), Button(9513), Button(9526),
 				Button(9541), Button(9556), Button(6201));
 			int[] subTools = { 7451, 9773, 10076, 10111, 10201, 10220, 10239, 10258, 10277, 10296, 10315, 10334,
