@@ -328,6 +328,7 @@ namespace Brivelin.CyApp
 			// dock manager with the catalog pane on the left
 			this.mDockManager.DefaultPaneSettings.AllowClose = DefaultableBoolean.False;
 			this.mDockManager.HostControl = this;
+			this.mDockManager.ImageList = this.mCatalogImageList;	// the toolbox items' images (AddToolboxItem)
 			this.mCatalog.Dock = DockStyle.Fill;
 			this.mDockableControlPane = new DockableControlPane(this.mCatalog);
 			this.mDockableControlPane.Text = ResourceHelper.GetString(A.MR.L(12929));

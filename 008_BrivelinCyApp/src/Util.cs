@@ -27,7 +27,8 @@ namespace Brivelin.CyApp
         internal const string SHOW_DEFAULT_TAB_INFO_ID = "SHOW_DEFAULT_TAB_INFO_ID";
         internal const string TAB_INFO_ID = "TAB_INFO_ID";
         internal const string TOOLBAR_ERROR_MESSAGE_ID = "TOOLBAR_ERROR_MESSAGE_ID";
-        internal const string UNDO_BUTTON_ID = "UNDO_BUTTON_ID";
+        // the undo drop-down: the tool EnableUndoButton looks up through Str.Res(8499)
+        internal static readonly string UNDO_BUTTON_ID = Str.Res(8499);
         internal const string UNDO_COUNT_TEXT_TEMPLATE_ID = "UNDO_COUNT_TEXT_TEMPLATE_ID";
         internal const string UNDO_ID = "UNDO_ID";
         internal const string UNDO_MANY_ITEM_TEXT_ID = "UNDO_MANY_ITEM_TEXT_ID";

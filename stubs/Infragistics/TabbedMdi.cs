@@ -28,7 +28,21 @@ namespace Infragistics.Win.UltraWinTabbedMdi
         public ViewStyle ViewStyle { get; set; }
         public TabGroupSettings TabGroupSettings { get; } = new TabGroupSettings();
         public TabSettings TabSettings { get; } = new TabSettings();
-        public bool Enabled { get; set; } = true;
+        private bool enabled = true;
+        /// <summary>Off: no tabs, the children are plain MDI windows; on: the active child gets its tab.</summary>
+        public bool Enabled
+        {
+            get { return enabled; }
+            set
+            {
+                enabled = value;
+                if (strip == null) return;
+                if (value) { OnChildActivate(this, EventArgs.Empty); return; }
+                pages.Clear();
+                strip.TabPages.Clear();
+                strip.Visible = false;
+            }
+        }
         public void BeginInit() { }
         public void EndInit() { }
 
@@ -54,7 +68,7 @@ namespace Infragistics.Win.UltraWinTabbedMdi
         private void OnChildActivate(object sender, EventArgs e)
         {
             var child = parent.ActiveMdiChild;
-            if (child == null || strip == null) return;
+            if (!enabled || child == null || strip == null) return;
             if (!pages.TryGetValue(child, out var page))
             {
                 page = new TabPage(child.Text);
