@@ -192,8 +192,19 @@ namespace Brivelin.CyDocMan
 		private void SetCurrentNode(ViewMan viewMan, UltraTreeNode docNode)
 		{
 			if (docNode == null) return;
-			ActivateNode(viewMan, docNode);
-			SelectCassette(null, docNode);
+			// the visibility changes that activating the node makes must not set it again
+			// (RaiseViewVisibilityChanged skips them while distributeCheckToTest is set)
+			bool distributing = distributeCheckToTest;
+			distributeCheckToTest = true;
+			try
+			{
+				ActivateNode(viewMan, docNode);
+				SelectCassette(null, docNode);
+			}
+			finally
+			{
+				distributeCheckToTest = distributing;
+			}
 		}
 
 		private void DistributeCheckingState(ViewMan viewMan, UltraTreeNode node)
