@@ -1,5 +1,5 @@
 // Stand-in for Infragistics.Win.UltraWinDock: dockable panes. An open pane shows its control in a panel docked to the
-// host's edge given by its dock area; a closed pane shows nothing.
+// host's edge given by its dock area (the open panes of one area one below the other); a closed pane shows nothing.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -126,6 +126,20 @@ namespace Infragistics.Win.UltraWinDock
                         foreach (Control c in area.Host.Controls) any |= c.Visible;
                         area.Host.Visible = any;
                     }
+                }
+            }
+            // the open panes of an area split it, one below the other in their order, the last filling the rest
+            foreach (var area in DockAreas)
+            {
+                if (area.Host == null) continue;
+                var shown = area.Panes.FindAll(p => p is DockableControlPane c && visible && !c.Closed && c.Control != null && c.Control.Parent == area.Host);
+                for (int i = 0; i < shown.Count; i++)
+                {
+                    var control = ((DockableControlPane)shown[i]).Control;
+                    bool last = i == shown.Count - 1;
+                    control.Dock = last ? DockStyle.Fill : DockStyle.Top;
+                    if (!last) control.Height = area.Host.Height / shown.Count;
+                    control.BringToFront();
                 }
             }
         }
