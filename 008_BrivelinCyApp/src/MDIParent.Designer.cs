@@ -194,14 +194,14 @@ namespace Brivelin.CyApp
 			this.bt = NewToolbar(cTOOLBARNAME_MENU, 0);
 			this.bt.IsMainMenuBar = true;
 			UltraToolbar standard = NewToolbar(cTOOLBARNAME_STANDARD, 1);
-			this.bz = NewToolbar(cTOOLBARNAME_MAIN, 1);
-			this.bu = NewToolbar(cTOOLBARNAME_VIEW_CONTROL, 1);
-			this.bw = NewToolbar(cTOOLBARNAME_3D, 1);
-			this.bv = NewToolbar(cTOOLBARNAME_APP_VIEW_CONTROL, 2);
-			this.ca = NewToolbar(A.MR.L(9105), 2);
-			this.bx = NewToolbar(A.MR.L(9061), 2);
-			this.cb = NewToolbar(cTOOLBARNAME_GRAPHIC, 3);
-			this.cc = NewToolbar(cTOOLBARNAME_PLUGIN_MENUS, 3);
+			this.bz = NewToolbar(cTOOLBARNAME_MAIN, 5);
+			this.bu = NewToolbar(cTOOLBARNAME_VIEW_CONTROL, 2);
+			this.bw = NewToolbar(cTOOLBARNAME_3D, 2);
+			this.bv = NewToolbar(cTOOLBARNAME_APP_VIEW_CONTROL, 3);
+			this.ca = NewToolbar(A.MR.L(9105), 3);
+			this.bx = NewToolbar(A.MR.L(9061), 3);
+			this.cb = NewToolbar(cTOOLBARNAME_GRAPHIC, 4);
+			this.cc = NewToolbar(cTOOLBARNAME_PLUGIN_MENUS, 4);
 
 			// File
 			PopupMenuTool file = Popup(9215, this.bt);

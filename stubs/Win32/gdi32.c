@@ -22,6 +22,8 @@ typedef int (*draw_line_fn)(void *graphics, void *pen, int x1, int y1, int x2, i
 typedef int (*create_brush_fn)(uint32_t argb, void **brush);
 typedef int (*delete_brush_fn)(void *brush);
 typedef int (*fill_rect_fn)(void *graphics, void *brush, int x, int y, int width, int height);
+typedef int (*get_dc_fn)(void *graphics, void **hdc);
+typedef int (*release_dc_fn)(void *graphics, void *hdc);
 
 #define CONTEXTS 16
 static Context contexts[CONTEXTS];
@@ -112,7 +114,7 @@ int MoveToEx(void *hdc, int x, int y, int *point)
 }
 
 /* From the current position to (x, y), the end point left out, as GDI draws. */
-int LineTo(void *hdc, int x, int y)
+static int line_to(void *hdc, int x, int y)
 {
 	Context *c = context(hdc);
 	Pen *pen = c->pen;
@@ -147,5 +149,19 @@ int LineTo(void *hdc, int x, int y)
 		dash_style(gp_pen, pen->style);
 	ok = draw_line(hdc, gp_pen, x0, y0, x, y) == 0;
 	delete_pen(gp_pen);
+	return ok;
+}
+
+/* libgdiplus keeps a graphics busy while its device context is out: the context goes back for
+ * the drawing and is taken again. */
+int LineTo(void *hdc, int x, int y)
+{
+	get_dc_fn get_dc = (get_dc_fn)gdiplus("GdipGetDC");
+	release_dc_fn release_dc = (release_dc_fn)gdiplus("GdipReleaseDC");
+	void *again = NULL;
+	if (!get_dc || !release_dc || release_dc(hdc, hdc) != 0)
+		return line_to(hdc, x, y);
+	int ok = line_to(hdc, x, y);
+	get_dc(hdc, &again);
 	return ok;
 }
