@@ -19,8 +19,9 @@ namespace Brivelin.PrilaZo.IO
     Report,
     ReportTemplate,
     Text,
-    CyDaf,
-    XML,
+    // the visualisation (material) file: AECMaterial and the material check read it by Material's paths
+    CyDaf = Material,
+    XML = Text + 2,
     CyExtern,
     Texture,
     USER_DATA,
