@@ -26,10 +26,22 @@ namespace Brivelin.CyAEC.Resources {
         public static global::System.Resources.ResourceManager ResourceManager {
             get {
                 if (object.ReferenceEquals(resourceMan, null)) {
-                    global::System.Resources.ResourceManager temp = new global::System.Resources.ResourceManager("Brivelin.CaltaRa.Resources.Strings", typeof(Strings).Assembly);
+                    global::System.Resources.ResourceManager temp = new KeyResourceManager("Brivelin.CaltaRa.Resources.Strings", typeof(Strings).Assembly);
                     resourceMan = temp;
                 }
                 return resourceMan;
+            }
+        }
+        
+        /// <summary>
+        ///   Stand-in while the resx of this class is not in the sources: a lookup gives its key back.
+        /// </summary>
+        sealed class KeyResourceManager : global::System.Resources.ResourceManager {
+            internal KeyResourceManager(string baseName, global::System.Reflection.Assembly assembly) : base(baseName, assembly) {
+            }
+            public override string GetString(string name, global::System.Globalization.CultureInfo culture) {
+                try { return base.GetString(name, culture); }
+                catch (global::System.Resources.MissingManifestResourceException) { return name; }
             }
         }
         
