@@ -482,7 +482,8 @@ namespace Brivelin.CyAEC
           // so that the after-handler re-enables clipping only if this call actually disabled it.
           if (e.Type == RemoveObjectsEventArgs.RemoveType.Default)
             {
-            AECManager.v = AECManager.DisableWallsAndRoomClipping();
+            if (AECManager.DisableWallsAndRoomClipping())
+              AECManager.v = e;
             return;
             }
           
@@ -499,9 +500,9 @@ namespace Brivelin.CyAEC
             {
             if (e.Type == RemoveObjectsEventArgs.RemoveType.Default)
               {
-              if (AECManager.v)
+              if (AECManager.v == e)
                 {
-                AECManager.v = false;
+                AECManager.v = null;
                 AECManager.EnableWallsAndRoomClipping();
                 }
               }
@@ -597,7 +598,8 @@ namespace Brivelin.CyAEC
           {
           if (e.EventType == Brivelin.CyCore.InsertObjectsEventArgs.InsertType.Insert)
             {
-            AECManager.v = AECManager.DisableWallsAndRoomClipping();
+            if (AECManager.DisableWallsAndRoomClipping())
+              AECManager.v = e;
             return;
             }
 
@@ -614,9 +616,9 @@ namespace Brivelin.CyAEC
             {
             if (e.EventType == Brivelin.CyCore.InsertObjectsEventArgs.InsertType.Insert)
               {
-              if (AECManager.v)
+              if (AECManager.v == e)
                 {
-                AECManager.v = false;
+                AECManager.v = null;
                 AECManager.EnableWallsAndRoomClipping(e.Objects);
                 }
               }

@@ -154,8 +154,9 @@ namespace Brivelin.CyAEC
 
         private static BaseObjectCollList deletedObjects = new BaseObjectCollList();
         private static bool clippingWallAndRelativeElementsDebug = false;
-        // set when a removal switched wall and room clipping off, so that its after-handler switches it on again
-        internal static bool v;
+        // the insertion or removal (its event arguments) that switched wall and room clipping off, so that its own
+        // after-handler switches it on again (a text object re-inserting itself inserts inside an insertion)
+        internal static object v;
 
         internal static BaseObjectCollList collectedObjects = new BaseObjectCollList();
 

@@ -14,21 +14,20 @@ namespace Brivelin.CyAEC.Tests
             this.aec = aec;
         }
 
-        internal static Document NewDocument()
-        {
-            Application.DocManager.NewDocument(false, null);
-            return (Document)Application.DocList[Application.DocList.Count - 1];
-        }
-
         [Fact]
-        public void NewDocumentHasEnvironmentBuildingAndFirstStorey()
+        public void NewDocumentHasEnvironmentBuildingFirstStoreyAndTerrain()
         {
-            Document doc = NewDocument();
+            Document doc = Aec.NewDocument();
             BEnvironment env = AECManager.GetEnvironment(doc);
             Assert.NotNull(env);
             Assert.NotNull(env.CurrentBuilding);
+            Assert.Single(env.Buildings);
             Assert.NotNull(env.CurrentBuilding.CurrentStory);
             Assert.Equal(1, env.CurrentBuilding.Stories.Count);
+            Assert.Equal(env.CurrentBuilding.Props.BaseLevel, env.CurrentBuilding.CurrentStory.Level);
+            // the terrain and its object are in the document
+            Assert.NotNull(env.Terrain);
+            Assert.Same(env.Terrain.TerrainObject, doc.FindBaseObjectByGuid(env.Terrain.TerrainObject.ObjectGuid));
         }
     }
 }

@@ -1,0 +1,77 @@
+using Brivelin.CyAEC.Elements;
+using Brivelin.CyAEC.Model;
+using Brivelin.CyCore;
+using Brivelin.CyCore.Collections;
+using Xunit;
+
+namespace Brivelin.CyAEC.Tests
+{
+    [Collection("aec")]
+    public class RoomTests
+    {
+        private const double T = 0.365;
+        private readonly AecFixture aec;
+
+        public RoomTests(AecFixture aec)
+        {
+            this.aec = aec;
+        }
+
+        [Fact]
+        public void FourWallsEncloseARoomOfTheInnerArea()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            Aec.InsertRectangle(doc, story, 4, 3);
+
+            Assert.Equal(1, story.Rooms.Count);
+            BRoom room = story.Rooms[0];
+            double area = (4 - T) * (3 - T);
+            Assert.Equal(area, room.GetArea(), 6);
+            Assert.Equal(area * story.Height, room.GetVolume(), 6);
+            Assert.NotNull(room.Floor);
+        }
+
+        [Fact]
+        public void ThreeWallsEncloseNoRoom()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            Aec.InsertWall(doc, story, 0, 0, 4, 0);
+            Aec.InsertWall(doc, story, 4, 0, 4, 3);
+            Aec.InsertWall(doc, story, 4, 3, 0, 3);
+
+            Assert.Equal(0, story.Rooms.Count);
+        }
+
+        [Fact]
+        public void AWallAcrossTheRoomSplitsIt()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            Aec.InsertRectangle(doc, story, 6, 3);
+            Aec.InsertWall(doc, story, 3, 0, 3, 3);
+
+            Assert.Equal(2, story.Rooms.Count);
+            double half = (3 - T / 2 - T / 2) * (3 - T);
+            Assert.Equal(half, story.Rooms[0].GetArea(), 6);
+            Assert.Equal(half, story.Rooms[1].GetArea(), 6);
+        }
+
+        [Fact]
+        public void RemovingAWallOpensTheRoom()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseWall[] walls = Aec.InsertRectangle(doc, story, 4, 3);
+            Assert.Equal(1, story.Rooms.Count);
+
+            // as the program deletes a selection
+            BaseObjectCollList selection = new BaseObjectCollList();
+            selection.Add(walls[2]);
+            doc.Remove(selection, Document.UndoMode.CreateItem);
+
+            Assert.Equal(0, story.Rooms.Count);
+        }
+    }
+}

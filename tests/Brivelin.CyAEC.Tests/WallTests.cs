@@ -1,0 +1,85 @@
+using System.Linq;
+using Brivelin.CyAEC.Elements;
+using Brivelin.CyAEC.Elements.Wall;
+using Brivelin.CyAEC.Model;
+using Brivelin.CyCore;
+using Brivelin.CyMath.Geo2D;
+using Xunit;
+
+namespace Brivelin.CyAEC.Tests
+{
+    [Collection("aec")]
+    public class WallTests
+    {
+        private const double Half = 0.365 / 2;
+        private readonly AecFixture aec;
+
+        public WallTests(AecFixture aec)
+        {
+            this.aec = aec;
+        }
+
+        private static System.Guid[] Joined(BaseWall wall)
+        {
+            return wall.intersectedWalls.Cast<IntersectionWall>().Select(i => i.WallGuid).ToArray();
+        }
+
+        private static bool HasPoint(Poly2 poly, double x, double y)
+        {
+            for (int i = 0; i < poly.PointCount; i++)
+                if (System.Math.Abs(poly[i].x - x) < 1e-9 && System.Math.Abs(poly[i].y - y) < 1e-9)
+                    return true;
+            return false;
+        }
+
+        [Fact]
+        public void TwoWallsMeetingAtACornerAreJoinedByAMitre()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseWall a = Aec.InsertWall(doc, story, 0, 0, 4, 0);
+            BaseWall b = Aec.InsertWall(doc, story, 4, 0, 4, 3);
+
+            Assert.Contains(b.ObjectGuid, Joined(a));
+            Assert.Contains(a.ObjectGuid, Joined(b));
+            // both outlines run to the outer and the inner corner: they meet on the mitre
+            foreach (BaseWall wall in new[] { a, b })
+            {
+                Assert.True(HasPoint(wall.TopViewEdgesIntersected, 4 + Half, -Half));
+                Assert.True(HasPoint(wall.TopViewEdgesIntersected, 4 - Half, Half));
+            }
+            // the wall's own outline stays as drawn
+            Assert.True(HasPoint(a.TopViewEdges, 4, -Half));
+        }
+
+        [Fact]
+        public void AWallThatMeetsNoOtherKeepsItsOutline()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseWall a = Aec.InsertWall(doc, story, 0, 0, 4, 0);
+            BaseWall b = Aec.InsertWall(doc, story, 0, 5, 4, 5);
+
+            Assert.Empty(a.intersectedWalls);
+            Assert.Empty(b.intersectedWalls);
+            Assert.Equal(4, a.TopViewEdgesIntersected.PointCount);
+            Assert.True(HasPoint(a.TopViewEdgesIntersected, 4, -Half));
+            Assert.True(HasPoint(a.TopViewEdgesIntersected, 4, Half));
+        }
+
+        [Fact]
+        public void AWallEndingOnAnotherStopsAtItsFace()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseWall a = Aec.InsertWall(doc, story, 0, 0, 4, 0);
+            BaseWall b = Aec.InsertWall(doc, story, 2, 0, 2, 3);
+
+            Assert.Contains(a.ObjectGuid, Joined(b));
+            // the butting wall starts at the through wall's face, not on its centre line
+            Assert.True(HasPoint(b.TopViewEdgesIntersected, 2 + Half, Half));
+            Assert.True(HasPoint(b.TopViewEdgesIntersected, 2 - Half, Half));
+            Assert.False(HasPoint(b.TopViewEdgesIntersected, 2 + Half, 0));
+        }
+    }
+}
