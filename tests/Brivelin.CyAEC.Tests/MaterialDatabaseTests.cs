@@ -1,0 +1,73 @@
+using System;
+using Brivelin.CyAEC.Materials;
+using Xunit;
+
+namespace Brivelin.CyAEC.Tests
+{
+    [Collection("aec")]
+    public class MaterialDatabaseTests
+    {
+        private readonly AecFixture aec;
+
+        public MaterialDatabaseTests(AecFixture aec)
+        {
+            this.aec = aec;
+        }
+
+        private static AECMaterialDatabase Reread()
+        {
+            AECMaterialDatabase reread = new AECMaterialDatabase();
+            reread.ReadDatabase();
+            return reread;
+        }
+
+        [Fact]
+        public void ANewUserMaterialIsSavedAndReadBackAndRemovedAgain()
+        {
+            AECMaterialDatabase database = AECManager.MaterialDatabase;
+            string name = "test material " + Guid.NewGuid().ToString("N");
+            AECMaterialData data = new AECMaterialData(name);
+            data.ThermalConductivity = 0.035;
+            // the user tree is the root's first category
+            AECMaterialCategory user = database.Root.Children[0];
+            Assert.True(user.IsUserMaterial);
+            AECMaterial material = new AECMaterial(data);
+            user.Materials.Add(material);
+
+            database.WriteDatabase();
+            AECMaterialDatabase reread = Reread();
+
+            AECMaterial found = reread.FindMaterial(name);
+            Assert.NotNull(found);
+            Assert.Equal(0.035, found.ThermalConductivity, 9);
+            Assert.True(reread.Root.Children[0].Materials.Contains(found));
+
+            user.Materials.Remove(material);
+            database.WriteDatabase();
+            Assert.Null(Reread().FindMaterial(name));
+        }
+
+        [Fact]
+        public void AnUnknownMaterialIsMadeOnlyWhenTheDefaultIsAskedFor()
+        {
+            AECMaterialDatabase database = AECManager.MaterialDatabase;
+            string unknown = "no such material " + Guid.NewGuid().ToString("N");
+
+            Assert.Null(database.CreateMaterial(unknown, false, false));
+            AECMaterial made = database.CreateMaterial(unknown, false, true);
+            Assert.Equal(ResourceHelper.GetString("DefaultMaterialName"), made.Name);
+        }
+
+        [Fact]
+        public void ANameWithABackslashFailsTheWriteCheck()
+        {
+            AECMaterialDatabase database = new AECMaterialDatabase();
+            database.ReadDatabase();
+            Assert.True(database.UserValidation(false));
+            AECMaterialCategory user = database.Root.Children[0];
+            user.Materials.Add(new AECMaterial(new AECMaterialData(@"in\valid")));
+
+            Assert.False(database.UserValidation(false));
+        }
+    }
+}
