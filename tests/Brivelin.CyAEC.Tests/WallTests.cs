@@ -81,5 +81,34 @@ namespace Brivelin.CyAEC.Tests
             Assert.True(HasPoint(b.TopViewEdgesIntersected, 2 - Half, Half));
             Assert.False(HasPoint(b.TopViewEdgesIntersected, 2 + Half, 0));
         }
+
+        [Fact]
+        public void AJoinedWallsSolidFillsItsMitredOutline()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseWall a = Aec.InsertWall(doc, story, 0, 0, 4, 0);
+            Assert.Equal(4 * 0.365 * a.Height, a.Solids[0].Volume(), 6);
+
+            Aec.InsertWall(doc, story, 4, 0, 4, 3);
+
+            // the mitre adds as much on the outer face as it takes on the inner one
+            Assert.Equal(1, a.Solids.Count);
+            Assert.Equal(4 * 0.365 * a.Height, a.Solids[0].Volume(), 6);
+            Assert.Equal(4 + Half, a.Solids[0].FacesPolys().GetBBox().max.x, 6);
+        }
+
+        [Fact]
+        public void AnOuterFaceSegmentHasTheAreaOfTheJoinedFace()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseWall[] walls = Aec.InsertRectangle(doc, story, 4, 3);
+
+            // the outer face of the first wall runs from corner to corner of the outer outline
+            Assert.Equal((4 + 2 * Half) * walls[0].Height, walls[0].GetWallSegmentArea(walls[0].WallSides[0].Segments[0], false, false), 6);
+            // the storey's outline: the outer faces all round
+            Assert.Equal(2 * (4 + 3 + 4 * Half) * walls[0].Height, story.GetOutlineArea(), 6);
+        }
     }
 }

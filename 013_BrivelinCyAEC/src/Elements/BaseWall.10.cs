@@ -17,10 +17,11 @@ namespace Brivelin.CyAEC.Elements
     public partial class BaseWall
     {
         /// <summary>
-        /// The length a layer strip reaches past the wall's start and end (GetLayerContour), so the
-        /// clip against the wall outline meets no coincident end edges: a millimetre.
+        /// The length a layer strip reaches past the wall's start and end (GetLayerContour), so that
+        /// it covers the joined ends (a mitre reaches past them) before it is cut to the wall outline:
+        /// 2 m, as the layout intersector reaches past a wall's ends.
         /// </summary>
-        internal static readonly double L = 0.001;
+        internal static readonly double L = 2.0;
 
         // Solids built for this wall by layer, outline, levels and materials: a rebuild with an
         // unchanged layer (a neighbour joined, the wall clipped again) takes a copy.

@@ -353,7 +353,7 @@ namespace Brivelin.CyAEC.Elements
       poly.Points.Add(poly.Points[0].AddedToPoint(LayoutProps.Layers[layerIndex].Width, across));
       poly.Closed = true;
       layerArea.Contours.Add(poly);
-      Poly2Ex poly2Ex = new Poly2Ex(Poly2Clipper.Clip(Poly2Clipper.OperationType.Difference, layerArea, new Poly2Ex(innerPoly)));
+      Poly2Ex poly2Ex = new Poly2Ex(Poly2Clipper.Clip(Poly2Clipper.OperationType.Intersection, layerArea, new Poly2Ex(innerPoly)));
 
       start.AddToPoint(LayoutProps.Layers[layerIndex].Width, across);
       end.AddToPoint(LayoutProps.Layers[layerIndex].Width, across);
