@@ -1,0 +1,71 @@
+using System.Linq;
+using Brivelin.CyAEC.Elements;
+using Brivelin.CyAEC.Elements.Roof;
+using Brivelin.CyAEC.Model;
+using Brivelin.CyCore;
+using Brivelin.CyMath;
+using Brivelin.CyMath.Geo3D;
+using Brivelin.CySolid;
+using Xunit;
+
+namespace Brivelin.CyAEC.Tests
+{
+    [Collection("aec")]
+    public class RoofTests
+    {
+        private readonly AecFixture aec;
+
+        public RoofTests(AecFixture aec)
+        {
+            this.aec = aec;
+        }
+
+        /// <summary>A roof of the default style (45 degrees, 0.5 m overhang) over the rectangle (0,0)-(10,8), built and inserted as the roof tool does.</summary>
+        private static BaseRoof InsertRoof(Document doc, BStory story)
+        {
+            Poly3 outline = new Poly3();
+            outline.Points.Add(new Vector3(0, 0, story.Level));
+            outline.Points.Add(new Vector3(10, 0, story.Level));
+            outline.Points.Add(new Vector3(10, 8, story.Level));
+            outline.Points.Add(new Vector3(0, 8, story.Level));
+            BaseRoof roof = new BaseRoof(doc, story, outline, new RoofStyleProperties());
+            Assert.True(roof.Rebuild());
+            doc.Insert(roof, story.CurrentFoil, Document.UndoMode.CreateItem);
+            return roof;
+        }
+
+        [Fact]
+        public void AHipRoofOverARectangleRisesToARidgeAlongTheLongSide()
+        {
+            Document doc = Aec.NewDocument();
+            BaseRoof roof = InsertRoof(doc, Aec.FirstStorey(doc));
+
+            Poly3[] surfaces = roof.Roof.GetRoofPolygons().Cast<Poly3>().ToArray();
+            Assert.Equal(4, surfaces.Length);
+            // eaves 0.5 out and 0.5 down; the ridge half the width up, from x 4 to 6
+            Assert.Equal(-0.5, roof.Roof.Min.z, 9);
+            Assert.Equal(4.0, roof.Roof.Max.z, 9);
+            Vector3[] ridge = surfaces.SelectMany(s => s.Points.Cast<Vector3>()).Where(p => System.Math.Abs(p.z - 4.0) < 1e-9).ToArray();
+            Assert.Contains(ridge, p => System.Math.Abs(p.x - 4) < 1e-9 && System.Math.Abs(p.y - 4) < 1e-9);
+            Assert.Contains(ridge, p => System.Math.Abs(p.x - 6) < 1e-9 && System.Math.Abs(p.y - 4) < 1e-9);
+            Assert.NotEmpty(roof.Solids);
+        }
+
+        [Fact]
+        public void ARoofOnAnUpperStoreyStandsAtThatStoreysLevel()
+        {
+            Document doc = Aec.NewDocument();
+            BBuilding building = AECManager.GetEnvironment(doc).CurrentBuilding;
+            StoryTransferProperties props = new StoryTransferProperties(building.CurrentStory);
+            props.Above = true;
+            props.ObjectTransfer = StoryTransferProperties.ObjectTransferType.None;
+            building.AddStory(props);
+            BStory upper = building.CurrentStory;
+
+            BaseRoof roof = InsertRoof(doc, upper);
+
+            double top = roof.Solids.Cast<Solid>().Max(s => s.FacesPolys().GetBBox().max.z);
+            Assert.Equal(upper.Level + 4.0, top, 6);
+        }
+    }
+}
