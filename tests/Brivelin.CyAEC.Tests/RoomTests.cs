@@ -73,5 +73,23 @@ namespace Brivelin.CyAEC.Tests
 
             Assert.Equal(0, story.Rooms.Count);
         }
+    
+        [Fact]
+        public void TheRoomsCeilingRestsOnItsWallsAtTheTopOfTheStorey()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseWall[] walls = Aec.InsertRectangle(doc, story, 4, 3);
+
+            BaseObjectCollList ceilings = AECManager.GetEnvironment(doc).GetObjects(ObjectSearchScope.GivenObject, story, typeof(BaseCeiling));
+            Assert.Equal(1, ceilings.Count);
+            BaseCeiling ceiling = (BaseCeiling)ceilings[0];
+            Assert.True(ceiling.Automatic);
+            // the room's outline widened by the walls' bearing depth
+            double bearing = walls[0].Props.BearingDepth;
+            Assert.Equal((4 - T + 2 * bearing) * (3 - T + 2 * bearing), ceiling.Contour.Area, 6);
+            // its top at the storey's top
+            Assert.Equal(story.Level + story.Height, ceiling.Level + ceiling.Thickness, 6);
+        }
     }
 }
