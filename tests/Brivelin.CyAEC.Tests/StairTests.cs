@@ -1,0 +1,46 @@
+using System.Linq;
+using Brivelin.CyAEC.Elements;
+using Brivelin.CyAEC.Elements.Stair;
+using Brivelin.CyAEC.Model;
+using Brivelin.CyCore;
+using Brivelin.CyMath;
+using Brivelin.CyMath.Geo3D;
+using Brivelin.CySolid;
+using Xunit;
+
+namespace Brivelin.CyAEC.Tests
+{
+    [Collection("aec")]
+    public class StairTests
+    {
+        private readonly AecFixture aec;
+
+        public StairTests(AecFixture aec)
+        {
+            this.aec = aec;
+        }
+
+        [Fact]
+        public void AStraightFlightClimbsTheStoreyInEvenSteps()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseStairProperties props = new BaseStairProperties(typeof(BaseStair), 0);
+            props.InputPolygon = new Poly3();
+            props.InputPolygon.Points.Add(new Vector3(0, 0, 0));
+            props.InputPolygon.Points.Add(new Vector3(4, 0, 0));
+            BaseStair stair = new BaseStair(doc, story, props);
+            doc.Insert(stair, story.CurrentFoil, Document.UndoMode.CreateItem);
+
+            double rise = props.StairHeight / props.StairSteps;
+            Assert.Equal(props.StairHeight / props.StairSteps, props.StepHeight, 9);
+            // the treads: thin solids of the step thickness, one above the other by the rise
+            double[] tops = stair.Solids.Cast<Solid>().Select(s => s.FacesPolys().GetBBox())
+                .Where(b => b != null && b.max.z - b.min.z > 0 && System.Math.Abs(b.max.z - b.min.z - props.StepThickness) < 1e-6)
+                .Select(b => b.max.z).OrderBy(z => z).ToArray();
+            Assert.Equal(props.StairSteps - 1, tops.Length);
+            for (int i = 1; i < tops.Length; i++)
+                Assert.Equal(rise, tops[i] - tops[i - 1], 6);
+        }
+    }
+}
