@@ -1,8 +1,11 @@
 using System.Linq;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Roof;
+using Brivelin.CyAEC.Elements.Layer;
+using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyCore;
+using Brivelin.CyCore.Collections;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CySolid;
@@ -66,6 +69,33 @@ namespace Brivelin.CyAEC.Tests
 
             double top = roof.Solids.Cast<Solid>().Max(s => s.FacesPolys().GetBBox().max.z);
             Assert.Equal(upper.Level + 4.0, top, 6);
+        }
+    
+        [Fact]
+        public void ADormerInsertedIntoARoofSectionLeavesTheRoofsSurfacesWhole()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseRoof roof = InsertRoof(doc, story);
+            RoofSection section = (RoofSection)roof.RoofProps.RoofSections[0];
+            // the dormer tool's property list: the dormer's, then a wall's and a layout's for each wall
+            BasePropertiesCollList props = new BasePropertiesCollList();
+            props.Add(new DormerBaseProperties(eDormerTypes.Gable));
+            foreach (WallLocation location in new[] { WallLocation.Front, WallLocation.Left, WallLocation.Right })
+                props.Add(new BaseWallProperties(typeof(BaseDormer), (int)location, true));
+            foreach (WallLocation location in new[] { WallLocation.Front, WallLocation.Left, WallLocation.Right })
+                props.Add(new BaseLayoutProperties(typeof(BaseDormer), (int)location, true));
+            BaseDormer dormer = new BaseDormer(doc, eDormerTypes.Gable, section, new Vector2(5, 2), false, props);
+
+            Assert.True(dormer.InsertIntoRoof(section, true));
+            doc.Insert(dormer, story.CurrentFoil, Document.UndoMode.CreateItem);
+
+            Assert.True(roof.Roof.HasDormer);
+            Assert.Contains(dormer, roof.Children.Cast<object>());
+            // the dormer's sections are no part of the roof's outline: the hip roof stays as it was
+            Assert.Equal(4, roof.Roof.GetRoofPolygons().Count);
+            Assert.Equal(-0.5, roof.Roof.Min.z, 9);
+            Assert.Equal(4.0, roof.Roof.Max.z, 9);
         }
     }
 }
