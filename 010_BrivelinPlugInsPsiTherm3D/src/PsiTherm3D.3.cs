@@ -89,7 +89,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 							this.bw = true;
 
 							//Actually expand group but force MainToolBar to remember it expanded (necc. if user switched to another group before module was activated)
-							Object objEvent = Application.MDIParent.CategoryGetToolObject(this.o.CategoryID);
+							Object objEvent = Application.MDIParent.CategoryGetToolObject(this.CategorieData.CategoryID);
 							if (objEvent != null)
 							{
 								Application.MDIParent.MainToolbarsManager_ActivatePluginTools(objEvent); //"Activate" tools
