@@ -1949,7 +1949,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 			ISuperElement3D checkWithEle, MeshSuperElementItem item, BaseList<MacroBaseEle> checkWithEleList)
 		{
 			MacroSolid macroSolid = new MacroSolid(checkWithEle);
-			macroSolid.ClearFaces();
+			macroSolid.InitiateFaceList();
 
 			// The lowest grid index of the part sets the layer the tetraeder corners are indexed
 			// from, and it goes back to the caller through the ref parameter.
@@ -2020,7 +2020,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 				}
 			}
 
-			macroSolid.FinalizeFaces();
+			macroSolid.TransferListToArray();
 			// Faces are added only when the solid ends with at least four; a collapsed tetraeder
 			// adds no element.
 			if (macroSolid.Faces.Length > 3)
