@@ -154,8 +154,9 @@ namespace Brivelin.CyAEC
 
         private static BaseObjectCollList deletedObjects = new BaseObjectCollList();
         private static bool clippingWallAndRelativeElementsDebug = false;
-        // set when a removal switched wall and room clipping off, so that its after-handler switches it on again
-        internal static bool v;
+        // the insertion or removal (its event arguments) that switched wall and room clipping off, so that its own
+        // after-handler switches it on again (a text object re-inserting itself inserts inside an insertion)
+        internal static object v;
 
         internal static BaseObjectCollList collectedObjects = new BaseObjectCollList();
 
@@ -723,6 +724,8 @@ namespace Brivelin.CyAEC
         {
             Application.RegisterBasePropertiesObject(new BaseInternalCladdingProperties(false));
             Application.RegisterBasePropertiesObject(new BaseLayoutProperties(typeof(BaseInternalCladding), 0, false));
+            Application.RegisterBasePropertiesObject(new Elements.Floor.BaseFloorProperties(null, false));
+            Application.RegisterBasePropertiesObject(new BaseLayoutProperties(typeof(BaseFloor), 0, false));
 
             Application.RegisterBasePropertiesObject(new RoomProperties());
             Application.RegisterBasePropertiesObject(new RoomLabelProperties());

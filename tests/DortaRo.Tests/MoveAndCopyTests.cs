@@ -1,7 +1,7 @@
 using System;
 using System.Linq;
 using Brivelin.CyCore;
-using Brivelin.PlugIns.Graphics2D.Tests;
+using Brivelin.CyCore.Tests;
 using Brivelin.PrilaZo.IO;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;

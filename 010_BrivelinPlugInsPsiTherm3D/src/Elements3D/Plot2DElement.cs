@@ -18,6 +18,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 	using Brivelin.CyAEC.Elements;
 
 	using DraraLio.Fem2DHeat.Plot;
+	using ResourceHelper = Brivelin.PlugIns.PsiTherm3D.ResourceHelper;
 
 
 	#region class Plot2DProperties
@@ -648,7 +649,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 		{
 			get
 			{
-				using (IBasePropertiesEnumerator ienum = this.Properties.GetEnumerator())
+				IBasePropertiesEnumerator ienum = this.Properties.GetEnumerator();
 				{
 					while (ienum.MoveNext())
 					{
@@ -722,7 +723,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 			if (baseObjects == null)
 				return null;
 
-			using (IIBaseObjectEnumerator ienum = baseObjects.GetEnumerator())
+			IIBaseObjectEnumerator ienum = baseObjects.GetEnumerator();
 			{
 				while(ienum.MoveNext())
 				{

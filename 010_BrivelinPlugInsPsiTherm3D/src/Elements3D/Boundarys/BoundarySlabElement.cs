@@ -16,6 +16,7 @@ using Brivelin.CyMath.Geo2D;
 
 using Brivelin.CyCore.Collections;
 
+using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Collections;
 using Brivelin.MeltaBex.Public;
 
@@ -26,6 +27,7 @@ using Brivelin.CyAEC.Collections;
 using Brivelin.AECPlus.Elements.Common;
 
 using Brivelin.CyNcStruct;
+using DortaRo.Elements.SlabElements;
 
 
 using Brivelin.PlugIns.PsiTherm3D.Mesh;

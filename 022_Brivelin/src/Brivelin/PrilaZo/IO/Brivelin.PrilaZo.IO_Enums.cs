@@ -19,8 +19,9 @@ namespace Brivelin.PrilaZo.IO
     Report,
     ReportTemplate,
     Text,
-    CyDaf,
-    XML,
+    // the visualisation (material) file: AECMaterial and the material check read it by Material's paths
+    CyDaf = Material,
+    XML = Text + 2,
     CyExtern,
     Texture,
     USER_DATA,
@@ -38,7 +39,10 @@ namespace Brivelin.PrilaZo.IO
     Script,
     Language,
     // names of other versions the 013 files use: same-meaning values, the rest added at the end.
-    DXF
+    DXF,
+    // names of another version 010 uses
+    LlFile = ReportTemplate,
+    CyFComponentDefinition
   }
 
   /// <summary>
