@@ -49,10 +49,14 @@ namespace Brivelin.CyMath
 
         #region Properties
 
-        public double this[int row, int col]
+        /// <summary>
+        /// Component comp (0..2) of axis axis: 0..2 the x, y, z directions, 3 the origin (as the
+        /// flat index axis * 3 + comp; the roof structure reads [3, 0] as the origin's x).
+        /// </summary>
+        public double this[int axis, int comp]
         {
-            get { return m[row, col]; }
-            set { m[row, col] = value; }
+            get { return m[comp, axis]; }
+            set { m[comp, axis] = value; }
         }
 
         /// <summary>

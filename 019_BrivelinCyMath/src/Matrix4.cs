@@ -44,8 +44,8 @@ namespace Brivelin.CyMath
             for (int i = 0; i < 3; i++)
             {
                 for (int j = 0; j < 3; j++)
-                    m[j, i] = source[i, j];
-                m[3, i] = source[i, 3];
+                    m[j, i] = source[j * 3 + i];
+                m[3, i] = source[9 + i];
                 m[i, 3] = 0.0;
             }
             m[3, 3] = 1.0;
@@ -163,8 +163,8 @@ namespace Brivelin.CyMath
             for (int i = 0; i < 3; i++)
             {
                 for (int j = 0; j < 3; j++)
-                    result[i, j] = m[j, i];
-                result[i, 3] = m[3, i];
+                    result[j * 3 + i] = m[j, i];
+                result[9 + i] = m[3, i];
             }
             return result;
         }

@@ -203,9 +203,9 @@ namespace Brivelin.AECPlus.Elements.Roof
         /// Builds a beam placement from the stored global beam matrix, slid along its own X axis so
         /// that it starts level with the ray origin.
         /// </summary>
-        private Matrix34 CalcBeamMatrix(RayXYZ rayAxis, RoofStaticalStructure.PurlinStatInfo statInfo)
+        private Matrix34 CalcBeamMatrix(RayXYZ rayAxis, A.PurlinPlacement statInfo)
         {
-            Matrix34 matrix = new Matrix34(statInfo.beamGlobalMatrix);
+            Matrix34 matrix = new Matrix34(statInfo.Transform);
             // globale Orientierung der Balkenachse
             Vector3 beamDir = matrix.MultNormalNotNormalize(new Vector3(1.0, 0.0, 0.0));
 
@@ -239,15 +239,15 @@ namespace Brivelin.AECPlus.Elements.Roof
         /// Used for beams the user has edited: the cross section comes from the assembly, and only
         /// the placement is moved to follow baseMatrix. Length and beam ends are not reset.
         /// </summary>
-        private bool ComputeBeamMatrix(BeamPurlin bp, Matrix34 baseMatrix, RoofStaticalStructure.PurlinStatInfo statInfo)
+        private bool ComputeBeamMatrix(BeamPurlin bp, Matrix34 baseMatrix, A.PurlinPlacement statInfo)
         {
             try
             {
                 // Querschnitt ermitteln
                 BaseNcBeamProperties beamProps = bp.BeamProperties;
-                beamProps.Width = statInfo.assembly.Size.x;      // Breite
-                beamProps.Height = statInfo.assembly.Size.y;     // Höhe
-                beamProps.Name = statInfo.assembly.Name;	// Name
+                beamProps.Width = statInfo.Purlin.Size.x;      // Breite
+                beamProps.Height = statInfo.Purlin.Size.y;     // Höhe
+                beamProps.Name = statInfo.Purlin.Name;	// Name
 
                 // Matrix korrigieren u. horizontal verschieben
                 Matrix34 currBMatrix = bp.Bough.Matrix;
@@ -272,14 +272,14 @@ namespace Brivelin.AECPlus.Elements.Roof
         /// <summary>
         /// Places the purlin for axis rayFix. It reuses the bEList entry at the same index when one
         /// exists and otherwise creates and adds a new purlin. It returns null only when an edited
-        /// beam cannot be repositioned. Precondition: the ray Tag is a PurlinStatInfo.
+        /// beam cannot be repositioned. Precondition: the ray Tag is a PurlinPlacement.
         /// </summary>
         private BeamPurlin ComputePurlin(RayXYZArray rayAxisArray, int rayFix, BaseObjectCollList bEList)
         {
             BeamPurlin bp = null;
 
             RayXYZ rayAxis = (RayXYZ)rayAxisArray.Rays[rayFix];
-            RoofStaticalStructure.PurlinStatInfo statInfo = rayAxis.Tag as RoofStaticalStructure.PurlinStatInfo;
+            A.PurlinPlacement statInfo = rayAxis.Tag as A.PurlinPlacement;
 
             // BalkenMatrix ermitteln
             Matrix34 matrix = CalcBeamMatrix(rayAxis, statInfo);
@@ -293,7 +293,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 int matIndex = -1;
                 // Maps the axis type to a slot in the parent roof's material list: 1 uses slot 4,
                 // 2 uses slot 0, 3 uses slot 8. Any other axis type leaves the material null.
-                switch (statInfo.axisType)
+                switch (statInfo.Kind)
                 {
                     case 1:
                         matIndex = 4;
@@ -330,9 +330,9 @@ namespace Brivelin.AECPlus.Elements.Roof
                 {
                     // Querschnitt ermitteln
                     BaseNcBeamProperties beamProps = bp.BeamProperties;
-                    beamProps.Width = statInfo.assembly.Size.x;      // Breite
-                    beamProps.Height = statInfo.assembly.Size.y;     // Höhe
-                    beamProps.Name = statInfo.assembly.Name;	// Name
+                    beamProps.Width = statInfo.Purlin.Size.x;      // Breite
+                    beamProps.Height = statInfo.Purlin.Size.y;     // Höhe
+                    beamProps.Name = statInfo.Purlin.Name;	// Name
 
                     // Holzart übernehmen
                     bp.CopyMaterialFrom(currMaterial);
@@ -353,7 +353,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                     rayAxis.Org.Tag = bp.Bough;
 
                     // Referenz merken
-                    statInfo.currObj = bp;
+                    statInfo.NodeElement = bp;
                 }
 	        }
 	        else
@@ -362,9 +362,9 @@ namespace Brivelin.AECPlus.Elements.Roof
                 // Querschnitt ermitteln
                 BaseNcBeamProperties beamProps = new BaseNcBeamProperties(typeof(BeamPurlin),
                                               eNcBeamTypes.FreeTimber, true /* braucht Z-Zugabe */);
-                beamProps.Width = statInfo.assembly.Size.x;      // Breite
-                beamProps.Height = statInfo.assembly.Size.y;     // Höhe
-                beamProps.Name = statInfo.assembly.Name;	// Name
+                beamProps.Width = statInfo.Purlin.Size.x;      // Breite
+                beamProps.Height = statInfo.Purlin.Size.y;     // Höhe
+                beamProps.Name = statInfo.Purlin.Name;	// Name
 
                 bp = new BeamPurlin(Document, matrix, rayAxis.Dir.Length, beamProps);
 
@@ -376,7 +376,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
                 // Referenz merken
                 rayAxis.Org.Tag = bp.Bough;
-                statInfo.currObj = bp;
+                statInfo.NodeElement = bp;
 
                 // Added without undo registration, because this runs as part of regenerating
                 // geometry.
@@ -475,14 +475,14 @@ namespace Brivelin.AECPlus.Elements.Roof
                 RayXYZArray axisList = new RayXYZArray();
                 foreach (RayXYZ ray in tempPurlinAxisList.Rays)
                 {
-                    RoofStaticalStructure.PurlinStatInfo nl = ray.Tag as RoofStaticalStructure.PurlinStatInfo;
+                    A.PurlinPlacement nl = ray.Tag as A.PurlinPlacement;
 
                     // Only axes whose stat info carries a height take part, so the height index
                     // can be compared against axisHeight.
-                    if (nl.axisType == axisType && true == nl.withHeight)
+                    if (nl.Kind == axisType && true == nl.Flag)
                     {
                         // gleiche Achse -> Pfette mit best. Höhe prüfen
-                        if (nl.height == axisHeight)
+                        if (nl.Index == axisHeight)
                         {
                             axisList.Add(ray);
                         }
@@ -545,7 +545,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 // reuses or creates the beam.
                 for(int idx=0; idx < axisList.Count; idx++)
                 {
-                    RoofStaticalStructure.PurlinStatInfo nl = axisList.Item(idx).Tag as RoofStaticalStructure.PurlinStatInfo;
+                    A.PurlinPlacement nl = axisList.Item(idx).Tag as A.PurlinPlacement;
                     if (idx < axisElList.Count)
                     {
                         // Pfette ggf. rotieren
@@ -556,13 +556,13 @@ namespace Brivelin.AECPlus.Elements.Roof
                             int newPrIdx = newPurlins.Add(bp);
 
                             bp.Bough.Attributes.Set(new NcAttribute(SL.L(210118), axisText, false));
-                            NcAttribute attrHeight = bp.Bough.Attributes.Set(new NcAttribute(SL.L(210131), nl.height.ToString(), false));
+                            NcAttribute attrHeight = bp.Bough.Attributes.Set(new NcAttribute(SL.L(210131), nl.Index.ToString(), false));
 
                             if (!bp.IsManuel(ComponentManuelFlags.rotated))
                             {
                                 // RotationsWert berechnen
                                 RayXYZ axis = axisList.Item(0) as RayXYZ;
-                                RoofStaticalStructure.PurlinStatInfo nlFirst = axis.Tag as RoofStaticalStructure.PurlinStatInfo;
+                                A.PurlinPlacement nlFirst = axis.Tag as A.PurlinPlacement;
                                 ComputeBeamMatrix(bp, CalcBeamMatrix(axis, nlFirst), nlFirst);
                             } 
                             else
@@ -580,7 +580,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                         int exElIdx = ExElement.Add(pBP);
                         int newPrIdx = newPurlins.Add(pBP);
                         NcAttribute attr = pBP.Bough.Attributes.Set(new NcAttribute(SL.L(210118), axisText, false));
-                        NcAttribute attrHeight = pBP.Bough.Attributes.Set(new NcAttribute(SL.L(210131), nl.height.ToString(), false));
+                        NcAttribute attrHeight = pBP.Bough.Attributes.Set(new NcAttribute(SL.L(210131), nl.Index.ToString(), false));
                     }
 
                 }
@@ -598,7 +598,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                             if (bp.IsManuel(ComponentManuelFlags.geometrical) || bp.IsManuel(ComponentManuelFlags.rotated))
                             {
                                 RayXYZ rayFirstAxis = axisList.Item(0) as RayXYZ;
-                                RoofStaticalStructure.PurlinStatInfo nlFirst = rayFirstAxis.Tag as RoofStaticalStructure.PurlinStatInfo;
+                                A.PurlinPlacement nlFirst = rayFirstAxis.Tag as A.PurlinPlacement;
                                 bool ok=false;
 
                                 if (bp.IsManuel(ComponentManuelFlags.rotated))
@@ -615,7 +615,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                                 if (ok)
                                 {
                                     NcAttribute attr = bp.Bough.Attributes.Set(new NcAttribute(SL.L(210118), axisText, false));
-                                    NcAttribute attrHeight = bp.Bough.Attributes.Set(new NcAttribute(SL.L(210131), nlFirst.height.ToString(), false));
+                                    NcAttribute attrHeight = bp.Bough.Attributes.Set(new NcAttribute(SL.L(210131), nlFirst.Index.ToString(), false));
                                     int pos = ExElement.Add(bp);
                                 }
                             }

@@ -1,0 +1,160 @@
+using System;
+using Brivelin.AECPlus.Elements.Beams;
+using Brivelin.AECPlus.Elements.Roof;
+using Brivelin.CyAEC;
+using Brivelin.CyAEC.Model;
+using Brivelin.CyAEC.Tests;
+using Brivelin.CyCore;
+using Brivelin.CyCore.Collections;
+using Brivelin.CyMath;
+using Brivelin.CyMath.Geo3D;
+using Xunit;
+
+namespace Brivelin.AECPlus.Tests
+{
+    /// <summary>Issue 13's roof jobs: a roof shape on a ground plan, rafters laid on one of its surfaces.</summary>
+    [Collection("aec")]
+    public class RoofTests
+    {
+        public RoofTests(AecFixture aec)
+        {
+        }
+
+        private static Document NewDocument()
+        {
+            Application.DocManager.NewDocument(false, null);
+            return (Document)Application.DocList[Application.DocList.Count - 1];
+        }
+
+        /// <summary>A roof shape on a width x depth rectangle, every section at the given pitch.</summary>
+        private static BaseRoofShape RectangleRoof(double width, double depth, double pitch)
+        {
+            return RectangleRoof(width, depth, pitch, false);
+        }
+
+        private static BaseRoofShape RectangleRoof(double width, double depth, double pitch, bool timber)
+        {
+            Document doc = NewDocument();
+            BStory story = AECManager.GetEnvironment(doc).CurrentBuilding.CurrentStory;
+            Poly3 ground = new Poly3();
+            ground.Points.Add(new Vector3(0, 0, 0));
+            ground.Points.Add(new Vector3(width, 0, 0));
+            ground.Points.Add(new Vector3(width, depth, 0));
+            ground.Points.Add(new Vector3(0, depth, 0));
+            RoofShapeProperties props = new RoofShapeProperties();
+            props.DefaultCrease.Pitch = pitch;
+            props.IsFreeTimberWork = timber;
+            BaseRoofShape roof = new BaseRoofShape(doc, story, ground, props);
+            if (timber)
+                roof.ConstructSolidGeometryEx(true, false);
+            else
+                roof.ConstructSolidGeometry();
+            return roof;
+        }
+
+        private static double Slope(Poly3 surface)
+        {
+            Vector3 normal = surface.GetPolygonPlane().Normal;
+            return Math.Acos(Math.Abs(normal.z) / normal.Length);
+        }
+
+        [Fact]
+        public void ARoofOnFourSectionsHasFourSurfacesSlopedAsTheirSections()
+        {
+            BaseRoofShape roof = RectangleRoof(10.0, 8.0, Math.PI / 6);
+
+            Assert.Equal(4, roof.FindChildren(typeof(BaseRoofSection), false).Count);
+            BaseObjectCollList surfaces = roof.FindChildren(typeof(BaseRoofSurface), true);
+            Assert.Equal(4, surfaces.Count);
+            foreach (BaseRoofSurface surface in surfaces)
+            {
+                BaseRoofCrease crease = surface.FindParent(typeof(BaseRoofCrease)) as BaseRoofCrease;
+                Assert.Equal(Math.PI / 6, crease.CreaseProperties.Data.Pitch, 9);
+                Assert.Equal(crease.CreaseProperties.Data.Pitch, Slope((Poly3)surface.RoofSurface), 6);
+            }
+        }
+
+        [Fact]
+        public void AHippedRoofOnARectangleHasTwoTrapezoidsAndTwoTriangles()
+        {
+            BaseRoofShape roof = RectangleRoof(10.0, 8.0, Math.PI / 4);
+
+            int triangles = 0, trapezoids = 0;
+            foreach (BaseRoofSurface surface in roof.FindChildren(typeof(BaseRoofSurface), true))
+            {
+                int corners = ((Poly3)surface.RoofSurface).PointCount;
+                if (corners == 3) triangles++;
+                if (corners == 4) trapezoids++;
+            }
+            Assert.Equal(2, triangles);
+            Assert.Equal(2, trapezoids);
+        }
+
+        [Fact]
+        public void TheTimberStructureLaysAnEavesPurlinOnEachSectionAndARidgePurlinAsLongAsTheRidge()
+        {
+            // a hipped roof at 45 degrees on 10 x 8: its ridge runs 10 - 8 = 2 long, 4 high
+            BaseRoofShape roof = RectangleRoof(10.0, 8.0, Math.PI / 4, true);
+
+            BaseObjectCollList sections = roof.FindChildren(typeof(BaseRoofSection), false);
+            int[] eaves = new int[sections.Count];
+            int ridge = 0;
+            foreach (BeamPurlin purlin in roof.FindChildren(typeof(BeamPurlin), true))
+            {
+                Matrix34 placement = purlin.Bough.ComputeGlobalMatrix();
+                Assert.Equal(0.0, placement.XAxis.z, 9);
+                if (placement.Origin.z < 1.0)
+                {
+                    eaves[sections.IndexOf((IBaseObject)purlin.FindParent(typeof(BaseRoofSection)))]++;
+                }
+                else
+                {
+                    ridge++;
+                    Assert.Equal(2.0, purlin.Bough.Parameter[0].mVal.dVal, 6);
+                }
+            }
+            Assert.Equal(new int[] { 1, 1, 1, 1 }, eaves);
+            Assert.True(ridge > 0);
+        }
+
+        [Fact]
+        public void RaftersOnASurfaceComeAsManyAsTheirSpacingAllows()
+        {
+            BaseRoofShape roof = RectangleRoof(10.0, 8.0, Math.PI / 4);
+            BaseRoofCrease eaves = null;
+            foreach (BaseRoofCrease crease in roof.FindChildren(typeof(BaseRoofCrease), true))
+            {
+                Vector3 along = crease.GetGlobalMatrix().MultNormalNotNormalize(new Vector3(1, 0, 0));
+                if (Math.Abs(along.y) < 1e-9 && crease.GetGlobalMatrix().Origin.y < 1e-9)
+                    eaves = crease;
+            }
+            Assert.NotNull(eaves);
+
+            // a 10 m eave, rafters 0.1 wide at most 0.75 apart, the first and last flush with the ends:
+            // 9.9 m between the outer axes need 14 gaps, so 15 rafters 9.9 / 14 apart
+            BeamDivideProperties props = new BeamDivideProperties(eDivideType.between_variable, typeof(BaseBeamArea), 0);
+            ParamDivideVariable divider = (ParamDivideVariable)props.Divider;
+            divider.mStartPos = 0.0;
+            divider.mEndPos = 10.0;
+            divider.mBeamWidth = divider.mBeamWidthLeft = divider.mBeamWidthRight = 0.1;
+            divider.mAboutAxisMeasure = 0.75;
+            BaseBeamArea area = new BaseBeamArea(roof.Document, props, eaves.GetGlobalMatrix());
+            area.ConstructSolidGeometry();
+
+            Assert.Equal(15, area.GetBeams().Count);
+            Assert.Equal(9.9 / 14, divider.AxisMeasure, 9);
+        }
+
+        [Fact]
+        public void AFieldNarrowerThanOneRafterTakesOnlyTheFixedFirstOne()
+        {
+            BeamDivideProperties props = new BeamDivideProperties(eDivideType.between_variable, typeof(BaseBeamArea), 0);
+            ParamFieldDivider divider = props.Divider;
+            divider.mStartPos = 0.0;
+            divider.mEndPos = 0.15;
+            divider.mBeamWidth = divider.mBeamWidthLeft = divider.mBeamWidthRight = 0.1;
+
+            Assert.Single(divider.GetAxisDists());
+        }
+    }
+}
