@@ -115,7 +115,8 @@ namespace Brivelin.PrilaZo.IO
 			// Setup the registers...
 			foreach (CyFileType fileType in Enum.GetValues(typeof(CyFileType)))
 			{
-				if (fileType != CyFileType.Custom)
+				// a name standing for another's value (CyDaf is Material) gets no second register
+				if (fileType != CyFileType.Custom && _Internals.IORegistry[fileType] == null)
 				{
 					switch (fileType)
 					{
