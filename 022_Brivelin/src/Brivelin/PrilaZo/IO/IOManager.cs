@@ -115,8 +115,7 @@ namespace Brivelin.PrilaZo.IO
 			// Setup the registers...
 			foreach (CyFileType fileType in Enum.GetValues(typeof(CyFileType)))
 			{
-				// a name standing for another's value (CyDaf is Material) gets no second register
-				if (fileType != CyFileType.Custom && _Internals.IORegistry[fileType] == null)
+				if (fileType != CyFileType.Custom)
 				{
 					switch (fileType)
 					{
