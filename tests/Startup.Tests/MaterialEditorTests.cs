@@ -64,10 +64,10 @@ namespace Startup.Tests
         }
 
         /// <summary>
-        /// Types the name into the material's data page when it opens and presses the page
-        /// dialog's OK, as a user does.
+        /// Types the text into the named box of the next modal dialog (the material's data page:
+        /// "xi", its name) and presses the dialog's OK, as a user does.
         /// </summary>
-        static Timer FillDataPage(string name)
+        static Timer Fill(string box, string name)
         {
             Timer timer = new Timer();
             timer.Interval = 100;
@@ -75,7 +75,7 @@ namespace Startup.Tests
             {
                 foreach (Form form in System.Windows.Forms.Application.OpenForms)
                 {
-                    Control[] text = form.Controls.Find("xi", true);
+                    Control[] text = form.Controls.Find(box, true);
                     if (form.Modal && text.Length > 0)
                     {
                         timer.Stop();
@@ -100,7 +100,7 @@ namespace Startup.Tests
             dialog.Show();
             AECMaterialDataBaseControl user = Tab(dialog, "mFieldTrainMaterialControl");
             user.DatabaseTree.ActiveNode = user.DatabaseTree.Nodes[0];
-            using (FillDataPage("Kalksandstein"))
+            using (Fill("xi", "Kalksandstein"))
                 Handler(user, "OnNewCategory_Click");
             Assert.Equal("Kalksandstein", user.DatabaseTree.Nodes[0].Nodes[user.DatabaseTree.Nodes[0].Nodes.Count - 1].Text);
 
@@ -158,7 +158,7 @@ namespace Startup.Tests
             dialog.Show();
             AECMaterialDataBaseControl user = Tab(dialog, "mFieldTrainMaterialControl");
             user.DatabaseTree.ActiveNode = user.DatabaseTree.Nodes[0];
-            using (FillDataPage("Porenbeton"))
+            using (Fill("xi", "Porenbeton"))
                 Handler(user, "OnNewCategory_Click");
             Assert.NotNull(AECManager.MaterialDatabase.FindMaterial("Porenbeton"));
 
@@ -211,6 +211,36 @@ namespace Startup.Tests
             user.DatabaseTree.ActiveNode = NodeOf(userRoot, userMaterial);
             Handler(user, "OnCopyMaterial");
             Assert.Same(adminClipboard, admin.CopyMaterial);
+            Press(dialog, "btnCancel");
+        }
+
+        /// <summary>
+        /// A visualisation file chosen in the file dialog is kept relative to the material paths,
+        /// by which the material and the material check find it again; removing it empties it.
+        /// </summary>
+        [Fact]
+        public void VisualisationFileIsSetRelativeToTheMaterialPathsAndRemoved()
+        {
+            AECMaterial material = new AECMaterial("Beton", false);
+            AECManager.MaterialDatabase.Root.Children[0].Materials.Add(material);
+            EditMaterialDatabaseDialog dialog = new EditMaterialDatabaseDialog();
+            dialog.Show();
+            AECMaterialDataBaseControl user = Tab(dialog, "mFieldTrainMaterialControl");
+            user.DatabaseTree.ActiveNode = NodeOf(user.DatabaseTree.Nodes[0], material);
+
+            string file = System.IO.Path.Combine(Brivelin.PrilaZo.GlobalConfig.CatalogPath, "Materials", "Texture", "concrete.png");
+            using (Fill("fileNameCombo", file))
+                Handler(user, "OnVisuFile_Click");
+            Assert.False(System.IO.Path.IsPathRooted(material.VisuMaterialFile));
+            Assert.Equal(System.IO.Path.GetFullPath(file), System.IO.Path.GetFullPath(
+                Brivelin.PrilaZo.IO.IOManager.IORegistry[Brivelin.PrilaZo.IO.CyFileType.Material].DefaultPaths.GetAbsolutePath(material.VisuMaterialFile)));
+
+            using (BoxCloser boxes = new BoxCloser())
+            {
+                boxes.Answer = DialogResult.Yes;
+                Handler(user, "OnRemoveVisuFile_Click");
+            }
+            Assert.Equal(string.Empty, material.VisuMaterialFile);
             Press(dialog, "btnCancel");
         }
     }

@@ -810,18 +810,19 @@ namespace Brivelin.CyAEC.Materials
                 if (material == null)
                     return;
 
-                Brivelin.PrilaZo.IO.LoaderList lc = IOManager.IORegistry[CyFileType.CyDaf].Loaders;
+                // Material (the build's CyDaf has no paths): AECMaterial and the check read the file by its paths.
+                Brivelin.PrilaZo.IO.LoaderList lc = IOManager.IORegistry[CyFileType.Material].Loaders;
 
-                CyOpenFileDialog laodDlg = new CyOpenFileDialog(CyFileType.CyDaf,lc);
+                CyOpenFileDialog laodDlg = new CyOpenFileDialog(CyFileType.Material,lc);
                 laodDlg.Text = Properties.Resources.chooseVisualisationFile;
-                laodDlg.InitialFile = CyUtil.IO.IOManager.IORegistry[CyFileType.CyDaf].DefaultPaths.GetAbsolutePath(material.VisuMaterialFile);
+                laodDlg.InitialFile = CyUtil.IO.IOManager.IORegistry[CyFileType.Material].DefaultPaths.GetAbsolutePath(material.VisuMaterialFile);
                 
 
 
                 if (laodDlg.ShowDialog(CyCore.Application.MDIWindow) == System.Windows.Forms.DialogResult.OK)
                 {
        
-                    string tmpPath = IOManager.IORegistry[CyFileType.CyDaf].DefaultPaths.GetRelativePath(laodDlg.ChosenFile);
+                    string tmpPath = IOManager.IORegistry[CyFileType.Material].DefaultPaths.GetRelativePath(laodDlg.ChosenFile);
 
                     if (material != null)
                     {

@@ -19,9 +19,8 @@ namespace Brivelin.PrilaZo.IO
     Report,
     ReportTemplate,
     Text,
-    // the visualisation (material) file: AECMaterial and the material check read it by Material's paths
-    CyDaf = Material,
-    XML = Text + 2,
+    CyDaf,
+    XML,
     CyExtern,
     Texture,
     USER_DATA,
