@@ -73,7 +73,7 @@ namespace DortaRo.Tests
 
         // Two copies of a bar from (0,0,0) to (2,0,0) by (0,3,0): the first lies 3 from the
         // original, the second 6; the original stays.
-        [Fact(Skip = "the tool's 3D cursor (Cursor3dUniversal) asks SceneManager.CreateGroupNode for its node, and the factory's hidden name is absent, so the tool can't be made (README: jobs that fail only because a hidden string is absent)")]
+        [Fact(Skip = "the tool's 3D cursor (Cursor3dUniversal) takes its node from SceneManager.CreateGroupNode, which asks for the scene-node factory named \"\" and gets null (README: jobs that fail only because a hidden string is absent), so the tool can't be made")]
         public void MoveAndCopyByAVectorPlacesEachCopyOneStepFurther()
         {
             Application.DocManager.NewDocument(false, null);
