@@ -26,7 +26,7 @@ namespace Brivelin.AECPlus
 		{
 			// The embedded resource name is a fixed prefix followed by name, resolved against the
 			// assembly and namespace of AECEvents.
-			return new Bitmap(typeof(Brivelin.AECPlus.AECEvents), A.SL.L(68) + name); //$NON-NLS-1
+			return Load(name); //$NON-NLS-1
 		}
 
 		/// <summary>
@@ -36,7 +36,7 @@ namespace Brivelin.AECPlus
 		{
 			// The source bitmap is scaled to a square of size by size pixels, so the aspect ratio
 			// is lost.
-			return new Bitmap (new Bitmap(typeof(Brivelin.AECPlus.AECEvents), A.SL.L(68) + name), size, size); //$NON-NLS-1
+			return new Bitmap (Load(name), size, size); //$NON-NLS-1
 		}
 
 
@@ -45,9 +45,16 @@ namespace Brivelin.AECPlus
 		/// </summary>
 		public static Bitmap LoadBitmap(string name, int x, int y) 
 		{
-			return new Bitmap(new Bitmap(typeof(Brivelin.AECPlus.AECEvents), A.SL.L(68) + name), x, y); //$NON-NLS-1
+			return new Bitmap(Load(name), x, y); //$NON-NLS-1
 		}
 
+
+		// The bitmap resources are not in the sources: without them a blank placeholder comes back.
+		private static Bitmap Load(string name)
+		{
+			try { return new Bitmap(typeof(Brivelin.AECPlus.AECEvents), A.SL.L(68) + name); } //$NON-NLS-1
+			catch (ArgumentException) { return new Bitmap(16, 16); }
+		}
 
 		/// <summary>
 		/// Gets a string loaded by ResourceManager
