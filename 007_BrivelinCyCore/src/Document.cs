@@ -242,6 +242,12 @@ namespace Brivelin.CyCore
         public ViewCollList Views =>
             this.docViewList;
 
+        /// <summary>
+        /// The foil of the active view when that view shows this document, else null.
+        /// </summary>
+        public BFoil ActiveFoil =>
+            Application.ActiveDocument == this ? Application.ActiveFoil : null;
+
         public int VisibleViewCount
         {
             get
