@@ -32,7 +32,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             // Returns null when no document foil is active; otherwise whatever
             // PsiDetail3DElement.Find yields for that foil, which may also be null.
-            CyCore.BFoilInternal actif = Brivelin.CyCore.Application.ActiveDocument.ActiveFoil;
+            CyCore.BFoilInternal actif = Brivelin.CyCore.Application.ActiveDocument.ActiveFoil as CyCore.BFoilInternal;
             if (actif != null)
             {
                 return PsiDetail3DElement.Find(actif);
