@@ -117,17 +117,43 @@ namespace Brivelin.AECPlus.Tests
             Assert.True(ridge > 0);
         }
 
+        private static BaseRoofCrease EavesCrease(BaseRoofShape roof)
+        {
+            foreach (BaseRoofCrease crease in roof.FindChildren(typeof(BaseRoofCrease), true))
+            {
+                Matrix34 frame = crease.GetGlobalMatrix();
+                if (Math.Abs(frame.XAxis.y) < 1e-9 && Math.Abs(frame.Origin.y) < 1e-9)
+                    return crease;
+            }
+            return null;
+        }
+
+        [Fact]
+        public void ARafterOnTheEavesSectionIsFittedFromTheEavesEdgeToTheRidge()
+        {
+            // hipped, 45 degrees, 10 x 8: from the eave (y = 0) the ridge is 4 away in plan
+            BaseRoofShape roof = RectangleRoof(10.0, 8.0, Math.PI / 4, true);
+            BaseRoofCrease eaves = EavesCrease(roof);
+            double overhang = eaves.CreaseProperties.Data.Overhang;
+            BaseNcBeamProperties props = new BaseNcBeamProperties(typeof(BeamRafter), eNcBeamTypes.FreeTimber, true);
+            // laid by hand a bit too long at both ends, up the slope at x = 5
+            Matrix34 laid = Matrix34.FromTwoPoints(new Vector3(5, -1.0, -1.0), new Vector3(5, 5.0, 5.0));
+            eaves.AddChildElement(new BeamRafter(roof.Document, laid, 6.0 * Math.Sqrt(2.0), props), false);
+
+            roof.ConstructSolidGeometryEx(true, false);
+
+            BeamRafter rafter = (BeamRafter)Assert.Single(eaves.FindChildren(typeof(BeamRafter), true));
+            Matrix34 placed = rafter.Bough.ComputeGlobalMatrix();
+            Assert.Equal(5.0, placed.Origin.x, 6);
+            Assert.Equal(-overhang, placed.Origin.y, 6);
+            Assert.Equal((4.0 + overhang) * Math.Sqrt(2.0), rafter.Bough.Parameter[0].mVal.dVal, 6);
+        }
+
         [Fact]
         public void RaftersOnASurfaceComeAsManyAsTheirSpacingAllows()
         {
             BaseRoofShape roof = RectangleRoof(10.0, 8.0, Math.PI / 4);
-            BaseRoofCrease eaves = null;
-            foreach (BaseRoofCrease crease in roof.FindChildren(typeof(BaseRoofCrease), true))
-            {
-                Vector3 along = crease.GetGlobalMatrix().MultNormalNotNormalize(new Vector3(1, 0, 0));
-                if (Math.Abs(along.y) < 1e-9 && crease.GetGlobalMatrix().Origin.y < 1e-9)
-                    eaves = crease;
-            }
+            BaseRoofCrease eaves = EavesCrease(roof);
             Assert.NotNull(eaves);
 
             // a 10 m eave, rafters 0.1 wide at most 0.75 apart, the first and last flush with the ends:

@@ -87,21 +87,12 @@ namespace Brivelin.AECPlus.BatiRoof
         }
 
         /// <summary>
-        /// The rafters' axes in the crease's frame, each tagged with its rafter and local matrix,
-        /// so rafters on one line can be found.
+        /// The rafters' axes in the crease's frame, each tagged with its rafter, so rafters on one
+        /// line can be found.
         /// </summary>
         internal RayXYZArray ComputeMergedRoofRafter(BaseRoofCrease crease, BaseObjectCollList rafters)
         {
-            RayXYZArray axes = this.GetRafterRays(crease, rafters);
-            foreach (RayXYZ axis in axes.Rays)
-            {
-                BeamRafter rafter = (axis.Tag as A.RafterPlacement).Rafter;
-                DataStatInfo info = new DataStatInfo();
-                info.hip = rafter;
-                info.beamLocalMatrix = rafter.Bough.Matrix;
-                axis.Tag = info;
-            }
-            return axes;
+            return this.GetRafterRays(crease, rafters);
         }
 
         /// <summary>

@@ -1059,7 +1059,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             // vorh. Kantholze anpassen
             for (int axisNum = 0; axisNum < axisList.Count; axisNum++)
             {
-                RoofStaticalStructure.DataStatInfo statInfo = axisList.Item(axisNum).Tag as RoofStaticalStructure.DataStatInfo;
+                A.RafterPlacement statInfo = axisList.Item(axisNum).Tag as A.RafterPlacement;
 
                 BeamRafter matchRafter = null;
 
@@ -1068,7 +1068,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                     // muss an ein Dach gehören
                     foreach (BeamRafter birTemp in staticRafterElements)
                     {
-                        if (statInfo.hip.Parent.Equals(birTemp.Parent))
+                        if (statInfo.Rafter.Parent.Equals(birTemp.Parent))
                         {
                             matchRafter = birTemp;
                             break;
@@ -1086,22 +1086,22 @@ namespace Brivelin.AECPlus.Elements.Roof
                     BeamRafter bRafter = matchRafter as BeamRafter;
 
                     // Balken vorhanden
-                    if (bRafter.Equals(statInfo.hip) == false)
+                    if (bRafter.Equals(statInfo.Rafter) == false)
                     {
                         // Eigenschaften übergeben
-                        bRafter.BeamProperties.CopyValuesFrom(statInfo.hip.BeamProperties);
+                        bRafter.BeamProperties.CopyValuesFrom(statInfo.Rafter.BeamProperties);
 
                         // lokale Transformationsmatrix
                         NcTree nctree = new NcTree();
-                        bRafter.Bough = nctree.Root.AddClient(statInfo.beamLocalMatrix);
+                        bRafter.Bough = nctree.Root.AddClient(statInfo.Node);
                         // Achsenfelder, anhand derer gebaut wurde
-                        statInfo.hip = bRafter;
+                        statInfo.Rafter = bRafter;
                     }
                     else
                     {
                         // neue lokale Transformationsmatrix
                         NcTree nctree = new NcTree();
-                        bRafter.Bough = nctree.Root.AddClient(statInfo.beamLocalMatrix);
+                        bRafter.Bough = nctree.Root.AddClient(statInfo.Node);
                     }
 
 
@@ -1111,11 +1111,11 @@ namespace Brivelin.AECPlus.Elements.Roof
                 else
                 {
                     // Material übernehmen / create new rafter
-                    BaseNcBeamProperties beamProps = new BaseNcBeamProperties(statInfo.hip.BeamProperties,
-                                                                            statInfo.beamLocalMatrix);
+                    BaseNcBeamProperties beamProps = new BaseNcBeamProperties(statInfo.Rafter.BeamProperties,
+                                                                            statInfo.Node);
                     BeamRafter matchNewRafter = this.CreateRafter(Document, beamProps);
                     matchNewRafter.Document = Document;
-                    int pos = (statInfo.hip.Parent as AECElement).AddChildElement(matchNewRafter, false);
+                    int pos = (statInfo.Rafter.Parent as AECElement).AddChildElement(matchNewRafter, false);
                 }
             }
         }
@@ -1176,10 +1176,10 @@ namespace Brivelin.AECPlus.Elements.Roof
                         if (RayXYZ.LineAboutLine(ray, rayAxis, dTol))
                         {
                             // genau bzw. übereinstimmend mit einem Raferkern
-                            RoofStaticalStructure.DataStatInfo statInfo = rayAxis.Tag as RoofStaticalStructure.DataStatInfo;
-                            if (statInfo != null && statInfo.hip != null)
+                            A.RafterPlacement statInfo = rayAxis.Tag as A.RafterPlacement;
+                            if (statInfo != null && statInfo.Rafter != null)
                             {
-                                int pos = fixGRList.Add(statInfo.hip);
+                                int pos = fixGRList.Add(statInfo.Rafter);
                             }
 
                             // die Achse (Sparrenkern) wird im Dachprozess nicht mehr bearbeitet
