@@ -39,8 +39,8 @@ namespace Brivelin.PrilaZo.IO
     Language,
     // names of other versions the 013 files use: same-meaning values, the rest added at the end.
     DXF,
-    // names of another version 010 uses
-    LlFile = ReportTemplate,
+    // names of another version 010 uses (added at the end: the registry takes one entry a value)
+    LlFile,
     CyFComponentDefinition
   }
 
