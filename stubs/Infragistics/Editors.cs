@@ -22,6 +22,8 @@ namespace Infragistics.Win
         public object Tag { get; set; }
         /// <summary>The look of the item; its Image (an image list index or an Image) is drawn before the text.</summary>
         public Appearance Appearance { get; set; }
+        /// <summary>In an option set, a checked item gives the set its first value.</summary>
+        public CheckState CheckState { get; set; }
         public override string ToString() { return DisplayText ?? Convert.ToString(DataValue); }
     }
 
@@ -184,6 +186,8 @@ namespace Infragistics.Win.UltraWinEditors
         public void EndInit() { Rebuild(); }
         public ValueListItemsCollection Items { get; }
         public int ItemSpacingHorizontal { get; set; }
+        /// <summary>Where the first option stands.</summary>
+        public Point ItemOrigin { get; set; }
         /// <summary>Kept as given; the options are drawn as plain radio buttons.</summary>
         public DefaultableBoolean UseFlatMode { get; set; }
         public int ItemSpacingVertical { get; set; }
@@ -219,10 +223,15 @@ namespace Infragistics.Win.UltraWinEditors
             SuspendLayout();
             foreach (var b in buttons) { Controls.Remove(b); b.Dispose(); }
             buttons.Clear();
-            int y = ItemSpacingVertical;
+            int y = ItemOrigin.Y + ItemSpacingVertical;
+            if (value == null)
+            {
+                var first = Items.Find(i => i.CheckState == CheckState.Checked);
+                if (first != null) value = first.DataValue;
+            }
             foreach (var item in Items)
             {
-                var rb = new RadioButton { Text = item.ToString(), AutoSize = true, Location = new Point(ItemSpacingHorizontal, y), Checked = Equals(item.DataValue, value) };
+                var rb = new RadioButton { Text = item.ToString(), AutoSize = true, Location = new Point(ItemOrigin.X + ItemSpacingHorizontal, y), Checked = Equals(item.DataValue, value) };
                 var it = item;
                 rb.CheckedChanged += (s, e) => { if (((RadioButton)s).Checked) Value = it.DataValue; };
                 buttons.Add(rb);
@@ -255,6 +264,8 @@ namespace Infragistics.Win.UltraWinEditors
         public void BeginInit() { }
         public void EndInit() { }
         public new ComboEditorItems Items { get; }
+        public event EventHandler SelectionChanged;
+        protected override void OnSelectedIndexChanged(EventArgs e) { base.OnSelectedIndexChanged(e); SelectionChanged?.Invoke(this, e); }
         public ImageList ImageList { get; set; }
         public Color ImageTransparentColor { get; set; }
         public new DropDownStyle DropDownStyle
