@@ -76,7 +76,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         {
             try
             {
-                this.boundaryDataCrtl1.InitDialog(this.boundData);
+                this.boundaryDataCrtl1.BOUND_SetDscipt(this.boundData);
             }
             catch
             {

@@ -25,7 +25,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages
             // The control is filled only when the page data is BoundaryAreaProperties; otherwise
             // it keeps its defaults.
             if (data != null)
-                boundaryDataCrtl.Init(data.Data);
+                boundaryDataCrtl.BOUND_SetDscipt(data.Data);
             base.OnInitDialogPage(sender, e);
         }
 

@@ -33,6 +33,11 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages
 
         #region <<< Constructors ... >>>
 
+        public GuideRoofSectionPage()
+        {
+            InitializeComponent();
+        }
+
         /// <summary>
         /// Initializes a new instance of the <see cref="GuideRoofSectionPage"/> class.
         /// </summary>
