@@ -174,7 +174,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                             // GetBoundarySurfaces and GetBoundaryFacePolys read only this bit, so
                             // this method must run before them.
                             macroFace.type |= 1;
-                            SetPointsTypeAndBoundaryId(macroMesh, macroFace, foundPoly);
+                            MarkBoundaryNodes(macroMesh, macroFace, foundPoly);
                             cnt++;
                         }
                     }
@@ -245,7 +245,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             }
         }
         public override Brivelin.CySolid.Solid GetVisuSolid(ref Vector3 center) 
-        { return ConstructVisuBox(this.parent.ParentDetail.DataMacroMesh, this.faces,ref center); }
+        { return CreateVisuSolid(this.parent.ParentDetail.DataMacroMesh, this.faces,ref center); }
         public override void CutUpToTetraeder(MeshSuperElement meshEle, List<MacroBaseEle> cutUpList)
         { CutUpBaseTetraeder(meshEle, this.faces, cutUpList); }
 
