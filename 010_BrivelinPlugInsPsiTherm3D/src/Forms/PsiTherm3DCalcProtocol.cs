@@ -460,7 +460,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
 			worker.ReportProgress(0, new MeFemEventArgs("Ergebnisse auf Zeichnung geschrieben", this, psiDetail));
 			hc.ClearData();
 			hc = null;
-			PsiTherm3D.Mesh.MeshSuperElement.ClearGCMemory();
+			MeshSuperElement.ClearGCMemory();
 			return true;
 		}
 
