@@ -22,7 +22,6 @@ using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.Roof;
 using Brivelin.AECPlus.Elements.Roof.C00.RoofComponents;
 using GarmeZo;
-using GarmeZo.C01;
 
 namespace Brivelin.AECPlus.BatiRoof
 {
@@ -133,8 +132,8 @@ namespace Brivelin.AECPlus.BatiRoof
                     double x = wHoleBBox3.min.x;
                     double w = wHoleBBox3.Width;
 
-                    wTopTrimmerRay = new RayXYZ(false , new Vector3(x, wHoleBBox3.max.y - 0.5 * wWidth_Trimmer_Rafter_Top, 0), new Vector3(w, 0, 0), new TrimmerJointData(eTrimmerLocation.top, wHolePoly as GarmeZoSurface));
-                    wBtmTrimmerRay = new RayXYZ(false, new Vector3(x, wHoleBBox3.min.y + 0.5 * wWidth_Trimmer_Rafter_Top, 0), new Vector3(w, 0, 0), new TrimmerJointData(eTrimmerLocation.bottom, wHolePoly as GarmeZoSurface));
+                    wTopTrimmerRay = new RayXYZ(false , new Vector3(x, wHoleBBox3.max.y - 0.5 * wWidth_Trimmer_Rafter_Top, 0), new Vector3(w, 0, 0), new A.TrimmerPlacement(eTrimmerLocation.top, wHolePoly as GarmeZoSurface));
+                    wBtmTrimmerRay = new RayXYZ(false, new Vector3(x, wHoleBBox3.min.y + 0.5 * wWidth_Trimmer_Rafter_Top, 0), new Vector3(w, 0, 0), new A.TrimmerPlacement(eTrimmerLocation.bottom, wHolePoly as GarmeZoSurface));
                 }
 
                 // Poly2 wHolePolyfür x ermitteln
@@ -163,7 +162,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     // the packed piece. It sits half a width outside the hole edge.
                     if (width_left > wWidth_Trimmer_Joist_Top)
                     {
-                        wLeftTrimmerRay = new RayXYZ(false, new Vector3(wRoofWindowHoleBBox2XY.min.x - 0.5 * wWidth_Trimmer_Joist_Top, y , 0), new Vector3(0, height, 0), new TrimmerJointData(eTrimmerLocation.left, wHolePoly as GarmeZoSurface));
+                        wLeftTrimmerRay = new RayXYZ(false, new Vector3(wRoofWindowHoleBBox2XY.min.x - 0.5 * wWidth_Trimmer_Joist_Top, y , 0), new Vector3(0, height, 0), new A.TrimmerPlacement(eTrimmerLocation.left, wHolePoly as GarmeZoSurface));
 
                         // A side trimmer that would cross another hole's edge is dropped.
                         if (IsCollision(wLeftTrimmerRay, holesXY))
@@ -174,7 +173,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                     if (width_right > wWidth_Trimmer_Joist_Top)
                     {
-                        wRightTrimmerRay = new RayXYZ(false, new Vector3(wRoofWindowHoleBBox2XY.max.x + 0.5 * wWidth_Trimmer_Joist_Top, y, 0), new Vector3(0, height, 0), new TrimmerJointData(eTrimmerLocation.right, wHolePoly as GarmeZoSurface));
+                        wRightTrimmerRay = new RayXYZ(false, new Vector3(wRoofWindowHoleBBox2XY.max.x + 0.5 * wWidth_Trimmer_Joist_Top, y, 0), new Vector3(0, height, 0), new A.TrimmerPlacement(eTrimmerLocation.right, wHolePoly as GarmeZoSurface));
 
                         if (IsCollision(wRightTrimmerRay, holesXY))
                         {
@@ -203,7 +202,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 foreach (RayXYZ wTrimmerRay in wTrimmerRayArray.Rays)
                 {
                     Vector3List wListRayDir = new Vector3List();                //Liste der Schnittpunkte eines neuen CrossReferenceEdges
-                    JointEdgePair wJointList2Rays = null;
+                    A.AL wJointList2Rays = null;
 
                     foreach (RayXYZ wBalken in balkenLinien.Rays)               //alle Balkenlinien, Schnittpunkte ermitteln
                     {
@@ -228,13 +227,13 @@ namespace Brivelin.AECPlus.BatiRoof
                         if (new Poly2(((wListRayDir[0].Tag as RayXYZ).Tag as GarmeZoEdge).Info.ParentSurface as Poly3).IsPointInside(new Vector2(wTrimmerRay.Org), true, false))
                         {
                             GarmeZoEdge wtmpRayRI = (wListRayDir[0].Tag as RayXYZ).Tag as GarmeZoEdge;
-                            wJointList2Rays = new JointEdgePair(null, wtmpRayRI.Info.CrossReference);
+                            wJointList2Rays = new A.AL(null, wtmpRayRI.Info.CrossReference);
 
                             wNewTrimmerRay = new RayXYZ(wTrimmerRay.Org, wListRayDir[0]);
                         }
                         else
                         {
-                            wJointList2Rays = new JointEdgePair(((wListRayDir[0].Tag as RayXYZ).Tag as GarmeZoEdge).Info.CrossReference, null);
+                            wJointList2Rays = new A.AL(((wListRayDir[0].Tag as RayXYZ).Tag as GarmeZoEdge).Info.CrossReference, null);
 
                             wNewTrimmerRay = new RayXYZ(wListRayDir[0], wTrimmerRay.End);
                         }
@@ -250,7 +249,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             wTrimmerRay.Org.CopyValuesFrom(wNewTrimmerRay.Org);
                             wTrimmerRay.Dir.CopyValuesFrom(wNewTrimmerRay.Dir);
 
-                            (wTrimmerRay.Tag as TrimmerJointData).wJointList2Rays = wJointList2Rays;
+                            (wTrimmerRay.Tag as A.TrimmerPlacement).Union = wJointList2Rays;
 
                             wBalkenZaehler++;
                         }
@@ -268,12 +267,12 @@ namespace Brivelin.AECPlus.BatiRoof
                             GarmeZoEdge wTmpRoofEdge0 = (wTmpRay0.Tag as GarmeZoEdge);
                             GarmeZoEdge wTmpRoofEdge1 = (wTmpRay1.Tag as GarmeZoEdge);
 
-                            wJointList2Rays = new JointEdgePair(wTmpRoofEdge0.Info.CrossReference, wTmpRoofEdge1.Info.CrossReference);
+                            wJointList2Rays = new A.AL(wTmpRoofEdge0.Info.CrossReference, wTmpRoofEdge1.Info.CrossReference);
 
                             wTrimmerRay.Org.CopyValuesFrom(wNewTrimmerRay.Org);
                             wTrimmerRay.Dir.CopyValuesFrom(wNewTrimmerRay.Dir);
 
-                            (wTrimmerRay.Tag as TrimmerJointData).wJointList2Rays = wJointList2Rays;
+                            (wTrimmerRay.Tag as A.TrimmerPlacement).Union = wJointList2Rays;
 
                             wBalkenZaehler++;
 
@@ -427,7 +426,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     if (wCurrJointCreaseRay != null)
                     {
                         object wTrimmerJointObjectData = wCurrJointCreaseRay.Tag;
-                        // The ray tag is transformed the same way. Its TrimmerJointData is carried
+                        // The ray tag is transformed the same way. Its TrimmerPlacement is carried
                         // over so the edge links survive.
                         RayXYZ wNewRayXYZ = Brivelin.CyNcStruct.Lib3D.RayXYZ.TransCoordinates(wCurrJointCreaseRay, p_roofCrease.tempGlobalMatrix);
 
@@ -450,13 +449,13 @@ namespace Brivelin.AECPlus.BatiRoof
 
                             foreach (NcNode wWasserAbTrimmerJointNode in wTrimmerJointCollection)
                             {
-                                // Joints whose ray tag is not JointData, or that have no edge
+                                // Joints whose ray tag is not a RafterPlacement, or that have no edge
                                 // pair, never take part in a rafter's Wasserab.
-                                JointData tmpJointData = ((wWasserAbTrimmerJointNode as NcBaseNode).Tag as RayXYZ).Tag as JointData;
+                                A.RafterPlacement tmpJointData = ((wWasserAbTrimmerJointNode as NcBaseNode).Tag as RayXYZ).Tag as A.RafterPlacement;
 
-                                if (tmpJointData != null && tmpJointData.wJointList2Rays != null)
+                                if (tmpJointData != null && tmpJointData.Union != null)
                                 {
-                                    if ((wCrossRef).Equals(tmpJointData.wJointList2Rays.StartEdge) || (wCrossRef).Equals(tmpJointData.wJointList2Rays.EndEdge))
+                                    if ((wCrossRef).Equals(tmpJointData.Union.gn) || (wCrossRef).Equals(tmpJointData.Union.M))
                                     {
                                         // A joint may touch the same rafter at both ends, so
                                         // duplicates are filtered out before SetWasserab.
@@ -496,7 +495,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 foreach (NcNode wTrimmer in wTrimmerJointCollection)
                 {
                     RayXYZ ray = (wTrimmer as NcBaseNode).Tag as RayXYZ;
-                    (ray.Tag as TrimmerJointData).trimmerNode = wTrimmer;
+                    (ray.Tag as A.TrimmerPlacement).Node = wTrimmer;
 
                     p_trimmerJointRayArray.Add(ray);
                 }

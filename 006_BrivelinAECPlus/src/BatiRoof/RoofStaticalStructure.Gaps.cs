@@ -2,7 +2,6 @@ using System;
 using System.Collections;
 
 using GarmeZo;
-using GarmeZo.C01;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.Common;
 using Brivelin.AECPlus.Elements.Roof;
@@ -107,15 +106,15 @@ namespace Brivelin.AECPlus.BatiRoof
             int used = 0;
             for (int i = 0; i < trimmerAxes.Count; i++)
             {
-                TrimmerJointData data = trimmerAxes.Item(i).Tag as TrimmerJointData;
-                if (data == null || data.trimmerNode == null)
+                A.TrimmerPlacement data = trimmerAxes.Item(i).Tag as A.TrimmerPlacement;
+                if (data == null || data.Node == null)
                 {
                     continue;
                 }
                 BeamTrimmerJoint joint = null;
                 foreach (BeamTrimmerJoint candidate in allJoints)
                 {
-                    if (candidate.IsManuel(ComponentManuelFlags.geometrical) && object.ReferenceEquals(candidate.Bough, data.trimmerNode))
+                    if (candidate.IsManuel(ComponentManuelFlags.geometrical) && object.ReferenceEquals(candidate.Bough, data.Node))
                     {
                         joint = candidate;
                     }
@@ -127,17 +126,17 @@ namespace Brivelin.AECPlus.BatiRoof
                 else if (used < trimmerJoints.Count)
                 {
                     joint = trimmerJoints[used++] as BeamTrimmerJoint;
-                    joint.Bough = new NcTree().Root.AddClient(data.trimmerNode);
+                    joint.Bough = new NcTree().Root.AddClient(data.Node);
                     joint.ConstructSolidGeometry();
                 }
                 else
                 {
-                    BaseNcBeamProperties properties = new BaseNcBeamProperties(BeamTrimmerJoint.GetDefaultProperties(crease, data.location), data.trimmerNode);
+                    BaseNcBeamProperties properties = new BaseNcBeamProperties(BeamTrimmerJoint.GetDefaultProperties(crease, data.Location), data.Node);
                     joint = new BeamTrimmerJoint(crease.Document, properties);
-                    AECElement opening = ((C1Poly3W)data.holeSurface).Tag as AECElement;
-                    if (opening == null && ((C1Poly3W)data.holeSurface).Tag is RoofHoleTag)
+                    AECElement opening = data.Element;
+                    if (opening == null && ((C1Poly3W)data.TrimmerSurface).Tag is RoofHoleTag)
                     {
-                        opening = (((C1Poly3W)data.holeSurface).Tag as RoofHoleTag).Element;
+                        opening = (((C1Poly3W)data.TrimmerSurface).Tag as RoofHoleTag).Element;
                     }
                     if (opening != null)
                     {
@@ -226,9 +225,9 @@ namespace Brivelin.AECPlus.BatiRoof
             foreach (NcNode trimmer in trimmers)
             {
                 RayXYZ ray = trimmer.Tag as RayXYZ;
-                JointData data = ray.Tag as JointData;
+                A.RafterPlacement data = ray.Tag as A.RafterPlacement;
                 Vector3 outside;
-                if (edge.Equals(data.wJointList2Rays.StartEdge))
+                if (edge.Equals(data.Union.gn))
                 {
                     outside = ray.Org - Vector3.Normalize(ray.Dir) * 10.0;
                 }
