@@ -123,10 +123,13 @@ namespace Brivelin.CyApp
 		private string bc { get { return mEditedDocumentAuxFilename; } set { mEditedDocumentAuxFilename = value; } }
 		private Brivelin.CyCore.Printing.PrintDocument bk { get { return mPrintDocument; } }
 
-		// The names MDIParent.7.cs's click handlers use: the category chooser, the tools toolbar,
-		// the plug-in menus toolbar, and the plug-in entries they look up (filled by no file).
+		// The names MDIParent.7.cs's click handlers use: the category chooser, the toolbar of the
+		// menu entry handlers' popups (_menuEntryHandlers, whose popups are plug-in menus: the
+		// plug-in menus toolbar; _bypass_this0 takes every click on that toolbar's own buttons,
+		// so it is not bx, whose plug-in tools reach their handlers), the plug-in menus toolbar,
+		// and the plug-in entries they look up (filled by no file).
 		private PopupMenuTool m_popupMenuTool { get { return ce; } }
-		private UltraToolbar m_ultraToolbarTools { get { return bx; } }
+		private UltraToolbar m_ultraToolbarTools { get { return cc; } }
 		private UltraToolbar m_ultraToolbarMenus { get { return cc; } }
 		private readonly List<KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>>> _toolsHandlers = new List<KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>>>();
 		private readonly List<FormExecutionV1> _menuEntryHandlers = new List<FormExecutionV1>();

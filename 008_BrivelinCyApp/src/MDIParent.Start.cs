@@ -86,15 +86,20 @@ namespace Brivelin.CyApp
 		}
 
 		// The rest of the chain: MDIParent.7.cs's handlers (category menu, plug-in tools by id, the
-		// cultures menu, plug-in menu entries). The bookkeeping before and after a click (L, M) is
-		// in no file and does nothing.
+		// cultures menu, plug-in menu entries). The bookkeeping before a click (L) is in no file
+		// and does nothing; after it (M) the toolbars update a handler left open ends (a category
+		// click ends in SetSelectionMode(false), which leaves its update to the caller).
 		private bool ex(ToolBase tool, MouseButtons button) { return _bypass_this(tool, button); }
 		private bool ew(ToolBase tool, MouseButtons button) { return _bypass_this10(tool, button); }
 		private bool L(StateButtonTool tool) { return _bypass_this2(tool); }
 		private bool M(ToolBase tool) { return _bypass_this0(tool); }
 		private bool fa(ToolBase tool) { return _bypass_this1(tool); }
 		private void L(ToolBase tool, MouseButtons button) { }
-		private void M(ToolBase tool, MouseButtons button) { }
+		private void M(ToolBase tool, MouseButtons button)
+		{
+			if (MainToolbarsManager.IsUpdating)
+				MainToolbarsManager.EndUpdate();
+		}
 
 		private void InvokeToolHandler(object toolHandler, IView activeView, Guid toolGuid, CategoryToolsData categoryData, ToolsData toolData)
 		{
