@@ -134,9 +134,10 @@ namespace Brivelin.CyDocMan
 			return FindDocument(doc);
 		}
 
+		// The document's own node (AddDocument fills it, RemoveDocument takes it from the tree).
 		private UltraTreeNode GetViewRootNode(Document doc)
 		{
-			return GetViewRootNode(FindDocument(doc), doc);
+			return FindDocument(doc);
 		}
 
 		private UltraTreeNode GetMatchingViewListNode(UltraTreeNode docNode, Document doc)
@@ -159,7 +160,7 @@ namespace Brivelin.CyDocMan
 
 		private void UpdateViewNames(Document doc)
 		{
-			UltraTreeNode root = GetViewRootNode(doc);
+			UltraTreeNode root = GetViewRootNode(FindDocument(doc), doc);
 			if (root == null) return;
 			foreach (UltraTreeNode n in root.Nodes)
 				if (n.Tag is IView) n.Text = (n.Tag as IView).ViewName;
