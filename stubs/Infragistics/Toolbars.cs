@@ -452,7 +452,7 @@ namespace Infragistics.Win.UltraWinToolbars
         private void BuildToolbars()
         {
             SuspendLayout();
-            Controls.Clear();
+            DisposeStrips();
             var bars = manager.Toolbars.FindAll(t => t.Visible);
             bars.Sort((a, b) => a.DockedRow != b.DockedRow ? a.DockedRow.CompareTo(b.DockedRow) : a.DockedColumn.CompareTo(b.DockedColumn));
             var rows = new List<ToolStrip>();
@@ -481,13 +481,44 @@ namespace Infragistics.Win.UltraWinToolbars
             ResumeLayout();
         }
 
+        /// <summary>The strips of the last build go, on this thread (left to the finalizer, Mono's disposal of a
+        /// strip's hosted control lays out a strip that is gone and ends the process); the form's own controls a
+        /// strip hosted stay.</summary>
+        private void DisposeStrips()
+        {
+            var old = new List<Control>();
+            foreach (Control c in Controls) old.Add(c);
+            Controls.Clear();
+            foreach (var c in old)
+            {
+                if (c is ToolStrip strip) KeepHostedControls(strip.Items);
+                c.Dispose();
+            }
+        }
+
+        /// <summary>A host goes with its strip (DisposeStrips), never by the finalizer.</summary>
+        private static T NoFinalizer<T>(T host) where T : ToolStripControlHost { GC.SuppressFinalize(host); return host; }
+
+        private static void KeepHostedControls(ToolStripItemCollection items)
+        {
+            for (int i = items.Count - 1; i >= 0; i--)
+            {
+                if (items[i] is ToolStripDropDownItem drop) KeepHostedControls(drop.DropDownItems);
+                var host = items[i] as ToolStripControlHost;
+                if (host == null || host is ToolStripComboBox) continue;
+                var control = host.Control;
+                items.RemoveAt(i);
+                control.Parent?.Controls.Remove(control);
+            }
+        }
+
         private ToolStripItem BuildItem(ToolBase t, SharedProps shared)
         {
             var root = manager.Tools[t.Key] ?? t;
             var container = (t as ControlContainerTool)?.Control != null ? (ControlContainerTool)t : root as ControlContainerTool;
             if (container != null && container.Control != null)
             {
-                var host = new ToolStripControlHost(container.Control) { ToolTipText = shared.ToolTipText, AutoSize = false };
+                var host = NoFinalizer(new ToolStripControlHost(container.Control) { ToolTipText = shared.ToolTipText, AutoSize = false });
                 int width = t.InstanceProps.Width > 0 ? t.InstanceProps.Width : shared.Width > 0 ? shared.Width : container.Control.Width;
                 host.Size = new Size(width, container.Control.Height);
                 return host;
@@ -505,14 +536,14 @@ namespace Infragistics.Win.UltraWinToolbars
             {
                 var drop = new ToolStripSplitButton(shared.Caption, image) { Enabled = shared.Enabled, ToolTipText = shared.ToolTipText ?? shared.Caption,
                     DisplayStyle = imageOnly ? ToolStripItemDisplayStyle.Image : ToolStripItemDisplayStyle.ImageAndText };
-                if (holder.Control != null) drop.DropDownItems.Add(new ToolStripControlHost(holder.Control) { AutoSize = false, Size = holder.Control.Size });
+                if (holder.Control != null) drop.DropDownItems.Add(NoFinalizer(new ToolStripControlHost(holder.Control) { AutoSize = false, Size = holder.Control.Size }));
                 holder.DropDown = drop;
                 drop.ButtonClick += (s, e) => manager.OnToolClick(root);
                 return drop;
             }
             if (root is ComboBoxTool combo)
             {
-                var box = new ToolStripComboBox { ToolTipText = shared.ToolTipText ?? shared.Caption, Enabled = shared.Enabled, DropDownStyle = ComboBoxStyle.DropDownList };
+                var box = NoFinalizer(new ToolStripComboBox { ToolTipText = shared.ToolTipText ?? shared.Caption, Enabled = shared.Enabled, DropDownStyle = ComboBoxStyle.DropDownList });
                 if (combo.ValueList != null) foreach (var item in combo.ValueList.ValueListItems) box.Items.Add(item);
                 box.SelectedIndexChanged += (s, e) => { if (combo.ValueList != null) combo.ValueList.SelectedIndex = box.SelectedIndex; manager.OnToolValueChanged(root); };
                 return box;
