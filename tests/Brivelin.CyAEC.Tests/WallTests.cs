@@ -53,6 +53,26 @@ namespace Brivelin.CyAEC.Tests
         }
 
         [Fact]
+        public void WallsMeetingAtAnAngleAreMitredOnTheBisector()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseWall a = Aec.InsertWall(doc, story, 0, 0, 4, 0);
+            // 45 degrees off a's direction, drawn from the far end towards the joint
+            BaseWall b = Aec.InsertWall(doc, story, 6, 2, 4, 0);
+
+            // the mitre runs half the turn (22.5 degrees) off the perpendicular
+            double reach = Half * System.Math.Tan(System.Math.PI / 8);
+            foreach (BaseWall wall in new[] { a, b })
+            {
+                Assert.True(HasPoint(wall.TopViewEdgesIntersected, 4 + reach, -Half));
+                Assert.True(HasPoint(wall.TopViewEdgesIntersected, 4 - reach, Half));
+            }
+            // what the mitre adds on one face it takes on the other
+            Assert.Equal(System.Math.Sqrt(8) * 0.365 * b.Height, b.Solids[0].Volume(), 6);
+        }
+
+        [Fact]
         public void AWallThatMeetsNoOtherKeepsItsOutline()
         {
             Document doc = Aec.NewDocument();
