@@ -1,7 +1,11 @@
+using System.Collections;
 using Brivelin.CyAEC.Elements;
+using Brivelin.CyAEC.Elements.Layer;
+using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
+using Brivelin.CyMath;
 using Xunit;
 
 namespace Brivelin.CyAEC.Tests
@@ -74,6 +78,31 @@ namespace Brivelin.CyAEC.Tests
             Assert.Equal(0, story.Rooms.Count);
         }
     
+        [Fact]
+        public void UndoingTheClosingWallTakesTheRoomAwayAndRedoBringsItBack()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            Aec.InsertWall(doc, story, 0, 0, 4, 0);
+            Aec.InsertWall(doc, story, 4, 0, 4, 3);
+            Aec.InsertWall(doc, story, 4, 3, 0, 3);
+            // the last wall as the wall tool inserts it: one undo step
+            ArrayList props = new ArrayList();
+            props.Add(new BaseWallProperties(typeof(BaseWall), 0, true));
+            props.Add(new BaseLayoutProperties(typeof(BaseWall), 0, true));
+            BaseWall last = new BaseWall(doc, story, new Vector3(0, 3, 0), new Vector3(0, 0, 0), 0, 0, props);
+            doc.Insert(last, story.CurrentFoil, "wall");
+            Assert.Equal(1, story.Rooms.Count);
+
+            doc.DocUndoManager.Undo();
+            Assert.Null(doc.FindBaseObjectByGuid(last.ObjectGuid));
+            Assert.Equal(0, story.Rooms.Count);
+
+            doc.DocUndoManager.Redo();
+            Assert.Equal(1, story.Rooms.Count);
+            Assert.Equal((4 - T) * (3 - T), story.Rooms[0].GetArea(), 6);
+        }
+
         [Fact]
         public void TheRoomsCeilingRestsOnItsWallsAtTheTopOfTheStorey()
         {
