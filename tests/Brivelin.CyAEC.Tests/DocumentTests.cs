@@ -1,5 +1,9 @@
+using System.IO;
+using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyCore;
+using Brivelin.CyCore.Serialization;
+using Brivelin.PrilaZo.IO;
 using Xunit;
 
 namespace Brivelin.CyAEC.Tests
@@ -28,6 +32,30 @@ namespace Brivelin.CyAEC.Tests
             // the terrain and its object are in the document
             Assert.NotNull(env.Terrain);
             Assert.Same(env.Terrain.TerrainObject, doc.FindBaseObjectByGuid(env.Terrain.TerrainObject.ObjectGuid));
+        }
+    
+        [Fact]
+        public void AnAecDocumentSavedAndOpenedAgainHasItsWallsAndRoom()
+        {
+            Document doc = Aec.NewDocument();
+            BaseWall[] walls = Aec.InsertRectangle(doc, Aec.FirstStorey(doc), 4, 3);
+            string file = Path.Combine(aec.Folder, "house.cyp");
+            IDocumentWriter writer = (IDocumentWriter)IOManager.IORegistry[CyFileType.Document].Writers[0];
+            Assert.True(writer.Write(doc, file, false));
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
+
+            Application.DocManager.OpenDocument(doc.DocumentFileName);
+            Document loaded = (Document)Application.DocList[Application.DocList.Count - 1];
+            Application.OnMdiChildActivate(loaded.Views[0]);
+
+            BStory story = AECManager.GetEnvironment(loaded).CurrentBuilding.CurrentStory;
+            BaseWall first = (BaseWall)loaded.FindBaseObjectByGuid(walls[0].ObjectGuid);
+            Assert.NotNull(first);
+            // the joined outline comes back with the wall
+            Assert.Equal(walls[0].TopViewEdgesIntersected.Area, first.TopViewEdgesIntersected.Area, 9);
+            Assert.Equal(1, story.Rooms.Count);
+            Assert.Equal((4 - 0.365) * (3 - 0.365), story.Rooms[0].GetArea(), 6);
+            Assert.True(Application.DocManager.CloseDocument(null, loaded));
         }
     }
 }

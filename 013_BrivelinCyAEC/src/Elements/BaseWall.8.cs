@@ -411,6 +411,9 @@ namespace Brivelin.CyAEC.Elements
 		public override void OnDeserialization(object sender)
 		{
 			base.OnDeserialization(sender);
+			// the outline from the loaded center line and levels, because the cached geometry is
+			// not read from the stream
+			BuildPrimalGeometry(true);
 		}
 		#endregion
 

@@ -388,9 +388,8 @@ namespace Brivelin.CyAEC.Elements
 
 			this.intersectedWalls = new ArrayList();
 
-			// The outline is rebuilt from the loaded center line and levels, because the cached
-			// geometry is not read from the stream.
-			BuildPrimalGeometry(true);
+			// The outline is rebuilt from the loaded center line and levels (OnDeserialization: it
+			// reads the wall's properties, which Mono's formatter has not filled in yet here).
 		}
 
 		protected override void Dispose(bool disposing)
