@@ -6,6 +6,8 @@ using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
+using Brivelin.CyCore.Serialization;
+using Brivelin.PrilaZo.IO;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CySolid;
@@ -96,6 +98,29 @@ namespace Brivelin.CyAEC.Tests
             Assert.Equal(4, roof.Roof.GetRoofPolygons().Count);
             Assert.Equal(-0.5, roof.Roof.Min.z, 9);
             Assert.Equal(4.0, roof.Roof.Max.z, 9);
+        }
+    
+        [Fact]
+        public void ARoofSavedAndOpenedAgainHasItsSurfaces()
+        {
+            Document doc = Aec.NewDocument();
+            BaseRoof roof = InsertRoof(doc, Aec.FirstStorey(doc));
+            string file = System.IO.Path.Combine(aec.Folder, "roof.cyp");
+            IDocumentWriter writer = (IDocumentWriter)IOManager.IORegistry[CyFileType.Document].Writers[0];
+            Assert.True(writer.Write(doc, file, false));
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
+
+            Application.DocManager.OpenDocument(doc.DocumentFileName);
+            Document loaded = (Document)Application.DocList[Application.DocList.Count - 1];
+            Application.OnMdiChildActivate(loaded.Views[0]);
+
+            BaseRoof again = (BaseRoof)loaded.FindBaseObjectByGuid(roof.ObjectGuid);
+            Assert.NotNull(again);
+            // the loader rebuilds the roof's geometry
+            Assert.Equal(4, again.Roof.GetRoofPolygons().Count);
+            Assert.Equal(4.0, again.Roof.Max.z, 9);
+            Assert.NotEmpty(again.Solids);
+            Assert.True(Application.DocManager.CloseDocument(null, loaded));
         }
     }
 }

@@ -86,6 +86,8 @@ namespace Brivelin.CyAEC.Elements.Roof
 		public override void GetObjectData( System.Runtime.Serialization.SerializationInfo info,
 			System.Runtime.Serialization.StreamingContext context)
 		{
+			// the base's keys, which the deserialization constructor reads through base(info, context)
+			base.GetObjectData(info, context);
 			info.AddValue(A.PP.L(54191	 /*"mJambWallDistance"*/), this.jambWallDistance);
 		}
 
