@@ -2,6 +2,8 @@ using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
+using Brivelin.CyCore.Serialization;
+using Brivelin.PrilaZo.IO;
 using Xunit;
 
 namespace Brivelin.CyAEC.Tests
@@ -70,6 +72,31 @@ namespace Brivelin.CyAEC.Tests
             Assert.Equal(4, walls.Count);
             foreach (BaseWall wall in walls)
                 Assert.Equal(second.Level, wall.LowerLevel, 9);
+            // the copies close a room there as the walls below do
+            Assert.Equal(1, second.Rooms.Count);
+            Assert.Equal(first.Rooms[0].GetArea(), second.Rooms[0].GetArea(), 6);
+        }
+
+        [Fact]
+        public void AnAddedStoreySavedAndOpenedAgainIsStillThere()
+        {
+            Document doc = Aec.NewDocument();
+            BBuilding building = AECManager.GetEnvironment(doc).CurrentBuilding;
+            BStory second = AddStorey(building, building.CurrentStory, true, StoryTransferProperties.ObjectTransferType.None);
+            string file = System.IO.Path.Combine(aec.Folder, "storeys.cyp");
+            IDocumentWriter writer = (IDocumentWriter)IOManager.IORegistry[CyFileType.Document].Writers[0];
+            Assert.True(writer.Write(doc, file, false));
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
+
+            Application.DocManager.OpenDocument(doc.DocumentFileName);
+            Document loaded = (Document)Application.DocList[Application.DocList.Count - 1];
+            Application.OnMdiChildActivate(loaded.Views[0]);
+
+            BBuilding again = AECManager.GetEnvironment(loaded).CurrentBuilding;
+            Assert.Equal(2, again.Stories.Count);
+            Assert.Equal(second.ObjectGuid, again.Stories[1].ObjectGuid);
+            Assert.Equal(second.Level, again.Stories[1].Level, 9);
+            Assert.True(Application.DocManager.CloseDocument(null, loaded));
         }
     }
 }

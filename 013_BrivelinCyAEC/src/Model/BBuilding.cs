@@ -602,6 +602,8 @@ namespace Brivelin.CyAEC.Model
             double levelOffset = above ? source.Height : -newStory.Height;
             newStory.Props.Level = source.Level + levelOffset;
             NewStoryRelocateAdjacent(source, newStory.Height, above);
+            // the storey is a document object on the building's foil, as the first storey is
+            Document.Insert(newStory, this.Foil, Document.UndoMode.None);
             AddStory(source, newStory, above);
 
             foreach (BFoil foil in source.Foils.BaseObjectList)
@@ -628,6 +630,9 @@ namespace Brivelin.CyAEC.Model
                     ApplyNewStoryOffset(newStory, source, obj, levelOffset);
             }
 
+            // the copies were added without insertion: the storey's walls are joined and its rooms
+            // made, as after loading
+            AECManager.MeCalculateGroundPlan(newStory, true, (BaseObjectCollList)null);
             currentStory = newStory;
             return true;
         }
