@@ -23,7 +23,7 @@ namespace Brivelin.PlugIns.PsiTherm
     /// Main class for PsiTherm 
     /// </summary>
     public partial class PsiTherm : Brivelin.DalraVel.IPlugIn, Brivelin.CyCore.Licensing.ILicenseComponent, Brivelin.CyCore.Licensing.ILicenseComponentDialog,
-        PsiCalc.Module.Plugin.IPsiTherm
+        IPsiTherm
   {
 
     

@@ -22,7 +22,6 @@ using Brivelin.PlugIns.PsiTherm.Properties;
 using Brivelin.PlugIns.PsiTherm.V2D;
 using Brivelin.PlugIns.PsiTherm.Mesh;
 using A;
-using AECPlus;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements
 {

@@ -311,7 +311,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 		}
 
 		// ----------------------------------------------------
-		internal Mesh2D Mesh 
+		internal Mesh.Mesh2D Mesh 
 		{ 
 			get{ return mesh2D;}  
 			set{ mesh2D = value;}

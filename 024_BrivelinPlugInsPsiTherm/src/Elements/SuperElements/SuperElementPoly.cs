@@ -20,6 +20,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
 	using Brivelin.CyMath.Geo2D;
 	using Brivelin.CyMath.Geo3D;
 	using Brivelin.CyMath;
+	using ResourceHelper = Brivelin.PlugIns.PsiTherm.ResourceHelper;
 
 	[Serializable, NineRays.Obfuscator.NotObfuscate]
 	public class SuperElementPoly : BasePoly, IPsiThermElement, ISuperElement, IResizableObject

@@ -20,6 +20,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
     using System;
     using System.Drawing;
     using System.Runtime.Serialization;
+    using ResourceHelper = Brivelin.PlugIns.PsiTherm.ResourceHelper;
 
     #endregion
 
