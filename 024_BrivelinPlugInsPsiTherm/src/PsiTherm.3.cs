@@ -829,7 +829,7 @@ namespace Brivelin.PlugIns.PsiTherm
                   detail.AddReferenceToSuperelement(element as BaseObject);
                 }
               }
-              if(detail.aqn().Count > 0)
+              if(detail.GetModuleSymbols().Count > 0)
               {
                 detail.YL(null);
                 PsiDetailElement.UpdateDrawing(null, detail.PsiProps);

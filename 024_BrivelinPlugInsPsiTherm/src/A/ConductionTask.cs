@@ -62,7 +62,7 @@ namespace A
 
         public abstract HeatConduction2D CreateSolver2D2Mats(FE side);
 
-        public abstract HeatConduction2D CreateSolver2D2Mats(FE side, bool checkOnly, out List<XE> errMsgs);
+        public abstract HeatConduction2D CreateSolver2D2Mats(FE side, bool checkOnly, out List<MeshEdge> errMsgs);
 
         public abstract IFvmHeat2D CreateFVMSolver(FE side);
 

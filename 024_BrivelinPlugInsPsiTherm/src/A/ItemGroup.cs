@@ -9,10 +9,10 @@ namespace A
     /// </summary>
     class ItemGroup
     {
-        public XE Main;
-        public List<XE> Related = new List<XE>();
+        public MeshEdge Main;
+        public List<MeshEdge> Related = new List<MeshEdge>();
 
-        public ItemGroup(XE main)
+        public ItemGroup(MeshEdge main)
         {
             this.Main = main;
         }

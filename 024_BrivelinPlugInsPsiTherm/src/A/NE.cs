@@ -17,7 +17,7 @@ namespace A
         public double gp;
         public double M;
         public object gs;
-        public List<XE> gq = new List<XE>();
+        public List<MeshEdge> gq = new List<MeshEdge>();
         public int gr = -1;
 
         public List<CellPair> BC_CellPairList = new List<CellPair>();

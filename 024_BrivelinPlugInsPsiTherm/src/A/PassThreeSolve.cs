@@ -530,7 +530,7 @@ class GridCollectorBase : ConductionTask {
     throw new Exception(ProgID.L(32747));
   }
 
-  public override HeatConduction2D CreateSolver2D2Mats(FE side, bool checkOnly, out List<XE> errMsgs) {
+  public override HeatConduction2D CreateSolver2D2Mats(FE side, bool checkOnly, out List<MeshEdge> errMsgs) {
     throw new Exception(ProgID.L(32747));
   }
 

@@ -23,7 +23,7 @@ namespace A
         public int Index = -1;
         public bool IsMarked = false;
 
-        List<XE> items;
+        List<MeshEdge> items;
         public VectorN() { }
 
 
@@ -55,18 +55,18 @@ namespace A
         /// <summary>
         /// Null until the first AddItem call.
         /// </summary>
-        public List<XE> Items
+        public List<MeshEdge> Items
         {
             get
             {
                 return items;
             }
         }
-        public void AddItem(XE item)
+        public void AddItem(MeshEdge item)
         {
             if (items == null)
             {
-                items = new List<XE>();
+                items = new List<MeshEdge>();
             }
             items.Add(item);
         }

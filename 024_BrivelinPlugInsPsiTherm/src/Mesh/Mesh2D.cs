@@ -71,7 +71,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Die Gesamtheit aller Finiten Elemente
         /// </summary>
-        public List<IE> Elements = new List<IE>();
+        public List<MeshElement> Elements = new List<MeshElement>();
         /// <summary>
         /// Liste der eigentlichen Knoten
         /// </summary>
@@ -198,10 +198,10 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 
 
                 /// check, union same layer per module            
-                isModule = psidetail.aqo();
+                isModule = psidetail.HasModuleSymbols();
                 if (isModule) /// work only for modules
                 {
-                    k = psidetail.aqn();
+                    k = psidetail.GetModuleSymbols();
                     for (i = 0; i < k.Count; i++)
                     {
                         for (k1 = i + 1; k1 < k.Count; k1++)
@@ -215,7 +215,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                         p2 = k[k1].BoundContur[0].Clone() as Poly2Ex;
                                         p1.Transform(k[i].Transformation.Matrix);
                                         p2.Transform(k[k1].Transformation.Matrix);
-                                        p3 = Poly2Ex.ClipPoly2Ex(Poly2Clipper.OperationType.ctIntersection, p1, p2);
+                                        p3 = Poly2Ex.ClipPoly2Ex(Poly2Clipper.OperationType.Intersection, p1, p2);
                                         if (p3 != null)
                                         {
                                             foreach( var p3a in p3)
@@ -328,10 +328,10 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 #endregion
 
                 #region Determine BorderLine
-                List<XE> bEle;
+                List<MeshEdge> bEle;
                 List<RV> ExtraLine;
                 bool bTransformElements = false;
-                bEle = new List<XE>();
+                bEle = new List<MeshEdge>();
                 ExtraLine = new List<RV>();
                 // The first pass gathers unlinked border edges, longest first, and the extra lines
                 // that cut them.
@@ -358,16 +358,16 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     BorderElements(out bEle, out ExtraLine);
                     if (ExtraLine.Count > 0)
                     {
-                        List<IE> tmpl = new List<IE>();
+                        List<MeshElement> tmpl = new List<MeshElement>();
 
                         foreach (RV rv in ExtraLine)
                         {
-                            IE e = rv.L.gv;
-                            e.hb = null;
-                            List<IE> lNeu = e.L(rv.L, rv.il);
+                            MeshElement e = rv.L.Element;
+                            e.Tag = null;
+                            List<MeshElement> lNeu = e.Split(rv.L, rv.il);
                             if (lNeu != null & lNeu.Count > 0)
                             {
-                                e.hb = lNeu;
+                                e.Tag = lNeu;
                                 tmpl.Add(e);
                             }
                         }
@@ -375,17 +375,17 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                         // The first piece replaces the old element at its index, and the other
                         // pieces are appended. This keeps existing positions stable while the list
                         // is edited.
-                        foreach (IE first in tmpl)
+                        foreach (MeshElement first in tmpl)
                         {
                             int iIndex = Elements.IndexOf(first);
                             if (iIndex >= 0)
                             {
-                                Elements[iIndex] = (first.hb as List<IE>)[0];
+                                Elements[iIndex] = (first.Tag as List<MeshElement>)[0];
                             }
                         }
-                        foreach (IE first in tmpl)
+                        foreach (MeshElement first in tmpl)
                         {
-                            List<IE> l = (List<IE>)first.hb;
+                            List<MeshElement> l = (List<MeshElement>)first.Tag;
                             for (int iFirst = 1; iFirst < l.Count; iFirst++)
                             {
                                 Elements.Add(l[iFirst]);
@@ -407,34 +407,34 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 // Each pair is compared only once: ele1 is removed from the candidates before they
                 // are scanned. The earlier element of a duplicate pair is kept and the later one
                 // is dropped.
-                List<IE> doubleElements = new List<IE>();
-                List<IE> candidates = new List<IE>(Elements);
+                List<MeshElement> doubleElements = new List<MeshElement>();
+                List<MeshElement> candidates = new List<MeshElement>(Elements);
                 foreach (var ele1 in Elements)
                 {
-                    if (ele1.hc) continue;
+                    if (ele1.Fixed) continue;
 
                     candidates.Remove(ele1);
 
-                    foreach (IE ele2 in candidates)
+                    foreach (MeshElement ele2 in candidates)
                     {
-                        if (!ele2.hc && ele1.hd.Length == ele2.hd.Length)
+                        if (!ele2.Fixed && ele1.Edges.Length == ele2.Edges.Length)
                         {
                             int iCountSame = 0;
                             // Elements are equal when every start node of ele1 equals some start
                             // node of ele2 and both have the same edge count, whatever the order
                             // of the nodes.
-                            foreach (XE rpp1 in ele1.hd)
+                            foreach (MeshEdge rpp1 in ele1.Edges)
                             {
-                                foreach (XE rpp2 in ele2.hd)
+                                foreach (MeshEdge rpp2 in ele2.Edges)
                                 {
-                                    if (rpp1.gt.Equals(rpp2.gt))
+                                    if (rpp1.Start.Equals(rpp2.Start))
                                     {
                                         /// Beide Elementknoten liegen auf gleicher Stelle
                                         iCountSame++;
                                     }
                                 }
                             }
-                            if (iCountSame == ele1.hd.Length)
+                            if (iCountSame == ele1.Edges.Length)
                             {
                                 if (!doubleElements.Contains(ele2))
                                 {
@@ -451,7 +451,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     {
                         SendMeshInfo(TF.L(31975), TF.L(32000) + Resources.Strings.meshRemoveDoubleEle, TF.L(32068));
                     }
-                    foreach (IE doubleElement in doubleElements)
+                    foreach (MeshElement doubleElement in doubleElements)
                     {
                         Elements.Remove(doubleElement);
                     }
@@ -510,7 +510,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     // divisor nonzero when there are fewer than 10 elements.
                     int iPart = Math.Max(1, Elements.Count / 10);
                     List<BV> l = new List<BV>();
-                    foreach (IE fitem2 in Elements)
+                    foreach (MeshElement fitem2 in Elements)
                     {
                         if (isModule)
                         {
@@ -520,26 +520,26 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                             }
                         }
 
-                        foreach (XE r in fitem2.hd)
+                        foreach (MeshEdge r in fitem2.Edges)
                         {
-                            if (!l.Contains(r.gt))
+                            if (!l.Contains(r.Start))
                             {
-                                r.gt.L(zoom);
-                                l.Add(r.gt);
+                                r.Start.L(zoom);
+                                l.Add(r.Start);
                             }
-                            if (!l.Contains(r.gu))
+                            if (!l.Contains(r.End))
                             {
-                                r.gu.L(zoom);
-                                l.Add(r.gu);
+                                r.End.L(zoom);
+                                l.Add(r.End);
                             }
                         }
                     }
 
                     // Element data derived from node positions is refreshed after the nodes have
                     // moved.
-                    foreach (IE itemni in Elements)
+                    foreach (MeshElement itemni in Elements)
                     {
-                        itemni.M();
+                        itemni.UpdateEdgeLengths();
                     }
                 }
                 #endregion
@@ -570,8 +570,8 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                         sup.FixElements.Clear();
                         foreach (var e in m.iv)
                         {
-                            IE ie1 = e;
-                            sup.FixElements.Add(new FemEleCoords(ie1.L()));
+                            MeshElement ie1 = e;
+                            sup.FixElements.Add(new FemEleCoords(ie1.ToPolygon()));
                         }
                     }
                 }
@@ -582,17 +582,17 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// Sammelt alle noch nicht verbundenen Randkanten und verbindet gleiche Kanten paarweise
         /// </summary>
         /// <param name="bEle"></param>
-        private void LinkBorderNodes(List<XE> bEle)
+        private void LinkBorderNodes(List<MeshEdge> bEle)
         {
             bEle.Clear();
-            XE found;
-            List<XE> open;
-            foreach (IE e in Elements)
+            MeshEdge found;
+            List<MeshEdge> open;
+            foreach (MeshElement e in Elements)
             {
-                foreach (XE xe in e.hd)
+                foreach (MeshEdge xe in e.Edges)
                 {
                     // Only edges with no partner (gw null) are border candidates.
-                    if (xe.gw == null)
+                    if (xe.Twin == null)
                     {
                         bEle.Add(xe);
                     }
@@ -602,19 +602,19 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             found = null;
             // The list open shrinks as pairs form, so each edge gets at most one partner. The
             // tolerance is 1e-7.
-            open = new List<XE>(bEle);
-            foreach (XE node in bEle)
+            open = new List<MeshEdge>(bEle);
+            foreach (MeshEdge node in bEle)
             {
                 found = null;
-                if (node.gw == null)
+                if (node.Twin == null)
                 {
-                    foreach (XE other in open)
+                    foreach (MeshEdge other in open)
                     {
-                        if (node.L(other, 0.0000001))
+                        if (node.IsReverseOf(other, 0.0000001))
                         {
                             found = other;
-                            node.gw = other;
-                            other.gw = node;
+                            node.Twin = other;
+                            other.Twin = node;
                             break;
                         }
                     }
@@ -647,11 +647,11 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             // requires every element's ha to be an MV.
             foreach (MV m in Modules)
             {
-                m.iv = new List<IE>();
+                m.iv = new List<MeshElement>();
             }
-            foreach (IE e in Elements)
+            foreach (MeshElement e in Elements)
             {
-                ((MV)e.ha).iv.Add(e);
+                ((MV)e.Owner).iv.Add(e);
             }
         }
 
@@ -704,7 +704,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 if (module.Equals(other)) continue;
                 // Only modules flagged with L are considered. At most one hit per module is added,
                 // and the contour loop stops at the first match.
-                if (!other.L) continue;
+                if (!other.IsModulePart) continue;
 
                 MV found = null;
                 foreach (Poly2 contour in other.iq.Contours)
@@ -745,16 +745,16 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             return result;
         }
 
-        private static void RefixNode(XE edge, BV node)
+        private static void RefixNode(MeshEdge edge, BV node)
         {
-            edge.apa();
-            foreach (XE x in node.L)
+            edge.UpdateLength();
+            foreach (MeshEdge x in node.Edges)
             {
-                x.apa();
+                x.UpdateLength();
             }
         }
 
-        private static void MergeNodes(XE sourceEdge, BV source, XE targetEdge, BV target)
+        private static void MergeNodes(MeshEdge sourceEdge, BV source, MeshEdge targetEdge, BV target)
         {
             new BV(target.M, target.P);
             target.apo(source);
@@ -768,22 +768,22 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         {
             // Every element that owns a module border edge is collected, so that it can be
             // validated after node merging.
-            List<IE> touched = new List<IE>();
+            List<MeshElement> touched = new List<MeshElement>();
             double dist;
-            List<IE> invalid;
+            List<MeshElement> invalid;
             foreach (MV module in Modules)
             {
-                foreach (XE edge in module.it)
+                foreach (MeshEdge edge in module.it)
                 {
-                    if (!touched.Contains(edge.gv))
+                    if (!touched.Contains(edge.Element))
                     {
-                        touched.Add(edge.gv);
+                        touched.Add(edge.Element);
                     }
                     // Edges shorter than 1e-8 are skipped, to avoid dividing by a near-zero length
                     // when forming the unit direction.
-                    if (edge.gx < mc_eps_lin) continue;
+                    if (edge.Length < mc_eps_lin) continue;
 
-                    Vector2 dir = edge.L() / edge.gx;
+                    Vector2 dir = edge.GetVector() / edge.Length;
                     foreach (MV other in Modules)
                     {
                         if (module.Equals(other)) continue;
@@ -791,14 +791,14 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                         // Only node pairs closer than the smaller iz of the two modules, but
                         // farther apart than 1e-8, are merged.
                         double maxDist = Math.Min(module.iz, other.iz);
-                        foreach (XE otherEdge in other.it)
+                        foreach (MeshEdge otherEdge in other.it)
                         {
-                            if (otherEdge.gx < mc_eps_lin) continue;
+                            if (otherEdge.Length < mc_eps_lin) continue;
 
-                            dist = edge.gt.apm(otherEdge.gu);
+                            dist = edge.Start.apm(otherEdge.End);
                             if (dist > mc_eps_lin && dist < maxDist)
                             {
-                                Vector2 otherDir = otherEdge.L() / otherEdge.gx;
+                                Vector2 otherDir = otherEdge.GetVector() / otherEdge.Length;
                                 // The dot product of two unit vectors is -1 only when they run in
                                 // opposite directions. The tolerance is 1e-6, which means
                                 // collinear edges of neighbours facing each other.
@@ -807,35 +807,35 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                     // The branch depends on which edge is shorter, and decides
                                     // which module's node is tested first before merging. A node
                                     // is only moved when its module's H check fails.
-                                    if (otherEdge.gx < edge.gx + mc_eps_lin)
+                                    if (otherEdge.Length < edge.Length + mc_eps_lin)
                                     {
-                                        Vector2 vOther = otherEdge.gu.L();
-                                        Vector2 vOwn = edge.gt.L();
+                                        Vector2 vOther = otherEdge.End.L();
+                                        Vector2 vOwn = edge.Start.L();
                                         if (module.apv(vOther) && other.apv(vOwn))
                                         {
                                             if (!other.H(vOther))
                                             {
-                                                MergeNodes(edge, edge.gt, otherEdge, otherEdge.gu);
+                                                MergeNodes(edge, edge.Start, otherEdge, otherEdge.End);
                                             }
                                             else if (!module.H(vOwn))
                                             {
-                                                MergeNodes(otherEdge, otherEdge.gu, edge, edge.gt);
+                                                MergeNodes(otherEdge, otherEdge.End, edge, edge.Start);
                                             }
                                         }
                                     }
                                     else
                                     {
-                                        Vector2 vOwn = edge.gt.L();
-                                        Vector2 vOther = otherEdge.gu.L();
+                                        Vector2 vOwn = edge.Start.L();
+                                        Vector2 vOther = otherEdge.End.L();
                                         if (other.apv(vOwn) && module.apv(vOther))
                                         {
                                             if (!module.H(vOwn))
                                             {
-                                                MergeNodes(otherEdge, otherEdge.gu, edge, edge.gt);
+                                                MergeNodes(otherEdge, otherEdge.End, edge, edge.Start);
                                             }
                                             else if (!other.H(vOther))
                                             {
-                                                MergeNodes(edge, edge.gt, otherEdge, otherEdge.gu);
+                                                MergeNodes(edge, edge.Start, otherEdge, otherEdge.End);
                                             }
                                         }
                                     }
@@ -848,13 +848,13 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
 
             // An element is dropped when merging leaves it with fewer than 3 points, with an area
             // below 1e-8 after removing duplicate points, or when evaluating it throws.
-            invalid = new List<IE>();
-            foreach (IE e in touched)
+            invalid = new List<MeshElement>();
+            foreach (MeshElement e in touched)
             {
                 try
                 {
-                    e.M();
-                    Poly2 poly = e.L();
+                    e.UpdateEdgeLengths();
+                    Poly2 poly = e.ToPolygon();
                     if (poly.Points.Count < 3)
                     {
                         invalid.Add(e);
@@ -873,7 +873,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     invalid.Add(e);
                 }
             }
-            foreach (IE e in invalid)
+            foreach (MeshElement e in invalid)
             {
                 Elements.Remove(e);
             }
@@ -884,84 +884,84 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// </summary>
         protected void JoinPlainModuleBorders()
         {
-            List<IE> touched = new List<IE>();
+            List<MeshElement> touched = new List<MeshElement>();
             double dist;
-            List<IE> invalid;
+            List<MeshElement> invalid;
             foreach (MV module in Modules)
             {
-                foreach (XE edge in module.it)
+                foreach (MeshEdge edge in module.it)
                 {
-                    if (!touched.Contains(edge.gv))
+                    if (!touched.Contains(edge.Element))
                     {
-                        touched.Add(edge.gv);
+                        touched.Add(edge.Element);
                     }
-                    if (edge.gx < mc_eps_lin) continue;
+                    if (edge.Length < mc_eps_lin) continue;
 
-                    Vector2 dir = edge.L() / edge.gx;
+                    Vector2 dir = edge.GetVector() / edge.Length;
                     foreach (MV other in Modules)
                     {
                         if (module.Equals(other)) continue;
                         // This variant only joins pairs where neither module is flagged with L.
                         // The flagged pairs are handled by JoinFlaggedModuleBorders.
-                        if (module.L || other.L) continue;
+                        if (module.IsModulePart || other.IsModulePart) continue;
 
                         double maxDist = Math.Min(module.iz, other.iz);
-                        foreach (XE otherEdge in other.it)
+                        foreach (MeshEdge otherEdge in other.it)
                         {
-                            if (otherEdge.gx < mc_eps_lin) continue;
+                            if (otherEdge.Length < mc_eps_lin) continue;
 
-                            dist = edge.gt.apm(otherEdge.gu);
+                            dist = edge.Start.apm(otherEdge.End);
                             if (dist > mc_eps_lin && dist < maxDist)
                             {
-                                Vector2 otherDir = otherEdge.L() / otherEdge.gx;
+                                Vector2 otherDir = otherEdge.GetVector() / otherEdge.Length;
                                 if (Math.Abs(dir.DotProduct(otherDir) + 1.0) < 0.000001)
                                 {
-                                    if (otherEdge.gx < edge.gx + mc_eps_lin)
+                                    if (otherEdge.Length < edge.Length + mc_eps_lin)
                                     {
-                                        Vector2 vOther = otherEdge.gu.L();
-                                        if (module.apv(vOther) && other.apv(edge.gt.L()))
+                                        Vector2 vOther = otherEdge.End.L();
+                                        if (module.apv(vOther) && other.apv(edge.Start.L()))
                                         {
                                             if (!other.P(vOther))
                                             {
-                                                edge.gt.M(otherEdge.gu);
-                                                otherEdge.apa();
-                                                foreach (XE x in otherEdge.gu.L)
+                                                otherEdge.End.apo(edge.Start);
+                                                otherEdge.UpdateLength();
+                                                foreach (MeshEdge x in otherEdge.End.Edges)
                                                 {
-                                                    x.apa();
+                                                    x.UpdateLength();
                                                 }
                                             }
                                             else
                                             {
-                                                otherEdge.gu.M(edge.gt);
-                                                edge.apa();
-                                                foreach (XE x in edge.gt.L)
+                                                edge.Start.apo(otherEdge.End);
+                                                edge.UpdateLength();
+                                                foreach (MeshEdge x in edge.Start.Edges)
                                                 {
-                                                    x.apa();
+                                                    x.UpdateLength();
                                                 }
                                             }
                                         }
                                     }
                                     else
                                     {
-                                        Vector2 vOwn = edge.gt.L();
-                                        if (other.apv(vOwn) && module.apv(otherEdge.gu.L()))
+                                        Vector2 vOwn = edge.Start.L();
+                                        if (other.apv(vOwn) && module.apv(otherEdge.End.L()))
                                         {
                                             if (!module.P(vOwn))
                                             {
-                                                otherEdge.gu.M(edge.gt);
-                                                edge.apa();
-                                                foreach (XE x in edge.gt.L)
+                                                edge.Start.apo(otherEdge.End);
+                                                edge.UpdateLength();
+                                                foreach (MeshEdge x in edge.Start.Edges)
                                                 {
-                                                    x.apa();
+                                                    x.UpdateLength();
                                                 }
                                             }
                                             else
                                             {
-                                                edge.gt.M(otherEdge.gu);
-                                                otherEdge.apa();
-                                                foreach (XE x in otherEdge.gt.L)
+                                                otherEdge.End.apo(edge.Start);
+                                                otherEdge.UpdateLength();
+                                                foreach (MeshEdge x in otherEdge.Start.Edges)
                                                 {
-                                                    x.apa();
+                                                    x.UpdateLength();
                                                 }
                                             }
                                         }
@@ -973,13 +973,13 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 }
             }
 
-            invalid = new List<IE>();
-            foreach (IE e in touched)
+            invalid = new List<MeshElement>();
+            foreach (MeshElement e in touched)
             {
                 try
                 {
-                    e.M();
-                    Poly2 poly = e.L();
+                    e.UpdateEdgeLengths();
+                    Poly2 poly = e.ToPolygon();
                     if (poly.Points.Count < 3)
                     {
                         invalid.Add(e);
@@ -998,7 +998,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     invalid.Add(e);
                 }
             }
-            foreach (IE e in invalid)
+            foreach (MeshElement e in invalid)
             {
                 Elements.Remove(e);
             }
@@ -1009,84 +1009,84 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// </summary>
         protected void JoinFlaggedModuleBorders()
         {
-            List<IE> touched = new List<IE>();
+            List<MeshElement> touched = new List<MeshElement>();
             double dist;
-            List<IE> invalid;
+            List<MeshElement> invalid;
             foreach (MV module in Modules)
             {
-                foreach (XE edge in module.it)
+                foreach (MeshEdge edge in module.it)
                 {
-                    if (!touched.Contains(edge.gv))
+                    if (!touched.Contains(edge.Element))
                     {
-                        touched.Add(edge.gv);
+                        touched.Add(edge.Element);
                     }
-                    if (edge.gx < mc_eps_lin) continue;
+                    if (edge.Length < mc_eps_lin) continue;
 
-                    Vector2 dir = edge.L() / edge.gx;
+                    Vector2 dir = edge.GetVector() / edge.Length;
                     foreach (MV other in Modules)
                     {
                         if (module.Equals(other)) continue;
                         // Only flagged neighbours are joined here, which complements
                         // JoinPlainModuleBorders.
-                        if (!other.L) continue;
+                        if (!other.IsModulePart) continue;
 
                         double maxDist = Math.Min(module.iz, other.iz);
-                        foreach (XE otherEdge in other.it)
+                        foreach (MeshEdge otherEdge in other.it)
                         {
-                            if (otherEdge.gx < mc_eps_lin) continue;
+                            if (otherEdge.Length < mc_eps_lin) continue;
 
-                            dist = edge.gt.apm(otherEdge.gu);
+                            dist = edge.Start.apm(otherEdge.End);
                             if (dist > mc_eps_lin && dist < maxDist)
                             {
-                                Vector2 otherDir = otherEdge.L() / otherEdge.gx;
+                                Vector2 otherDir = otherEdge.GetVector() / otherEdge.Length;
                                 if (Math.Abs(dir.DotProduct(otherDir) + 1.0) < 0.000001)
                                 {
-                                    if (otherEdge.gx < edge.gx + mc_eps_lin)
+                                    if (otherEdge.Length < edge.Length + mc_eps_lin)
                                     {
-                                        Vector2 vOther = otherEdge.gu.L();
-                                        if (module.apv(vOther) && other.apv(edge.gt.L()))
+                                        Vector2 vOther = otherEdge.End.L();
+                                        if (module.apv(vOther) && other.apv(edge.Start.L()))
                                         {
                                             if (!other.T(vOther))
                                             {
-                                                edge.gt.M(otherEdge.gu);
-                                                otherEdge.apa();
-                                                foreach (XE x in otherEdge.gu.L)
+                                                otherEdge.End.apo(edge.Start);
+                                                otherEdge.UpdateLength();
+                                                foreach (MeshEdge x in otherEdge.End.Edges)
                                                 {
-                                                    x.apa();
+                                                    x.UpdateLength();
                                                 }
                                             }
                                             else
                                             {
-                                                otherEdge.gu.M(edge.gt);
-                                                edge.apa();
-                                                foreach (XE x in edge.gt.L)
+                                                edge.Start.apo(otherEdge.End);
+                                                edge.UpdateLength();
+                                                foreach (MeshEdge x in edge.Start.Edges)
                                                 {
-                                                    x.apa();
+                                                    x.UpdateLength();
                                                 }
                                             }
                                         }
                                     }
                                     else
                                     {
-                                        Vector2 vOwn = edge.gt.L();
-                                        if (other.apv(vOwn) && module.apv(otherEdge.gu.L()))
+                                        Vector2 vOwn = edge.Start.L();
+                                        if (other.apv(vOwn) && module.apv(otherEdge.End.L()))
                                         {
                                             if (!module.T(vOwn))
                                             {
-                                                otherEdge.gu.M(edge.gt);
-                                                edge.apa();
-                                                foreach (XE x in edge.gt.L)
+                                                edge.Start.apo(otherEdge.End);
+                                                edge.UpdateLength();
+                                                foreach (MeshEdge x in edge.Start.Edges)
                                                 {
-                                                    x.apa();
+                                                    x.UpdateLength();
                                                 }
                                             }
                                             else
                                             {
-                                                edge.gt.M(otherEdge.gu);
-                                                otherEdge.apa();
-                                                foreach (XE x in otherEdge.gt.L)
+                                                otherEdge.End.apo(edge.Start);
+                                                otherEdge.UpdateLength();
+                                                foreach (MeshEdge x in otherEdge.Start.Edges)
                                                 {
-                                                    x.apa();
+                                                    x.UpdateLength();
                                                 }
                                             }
                                         }
@@ -1098,13 +1098,13 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 }
             }
 
-            invalid = new List<IE>();
-            foreach (IE e in touched)
+            invalid = new List<MeshElement>();
+            foreach (MeshElement e in touched)
             {
                 try
                 {
-                    e.M();
-                    Poly2 poly = e.L();
+                    e.UpdateEdgeLengths();
+                    Poly2 poly = e.ToPolygon();
                     if (poly.Points.Count < 3)
                     {
                         invalid.Add(e);
@@ -1123,7 +1123,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     invalid.Add(e);
                 }
             }
-            foreach (IE e in invalid)
+            foreach (MeshElement e in invalid)
             {
                 Elements.Remove(e);
             }
@@ -1134,63 +1134,63 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// </summary>
         protected void SnapModuleBorders()
         {
-            List<IE> touched = new List<IE>();
+            List<MeshElement> touched = new List<MeshElement>();
             double dist;
-            List<IE> invalid;
+            List<MeshElement> invalid;
             foreach (MV module in Modules)
             {
-                foreach (XE edge in module.it)
+                foreach (MeshEdge edge in module.it)
                 {
-                    if (!touched.Contains(edge.gv))
+                    if (!touched.Contains(edge.Element))
                     {
-                        touched.Add(edge.gv);
+                        touched.Add(edge.Element);
                     }
-                    if (edge.gx < mc_eps_lin) continue;
+                    if (edge.Length < mc_eps_lin) continue;
 
-                    Vector2 dir = edge.L() / edge.gx;
+                    Vector2 dir = edge.GetVector() / edge.Length;
                     foreach (MV other in Modules)
                     {
                         if (module.Equals(other)) continue;
-                        if (!other.L) continue;
+                        if (!other.IsModulePart) continue;
 
-                        foreach (XE otherEdge in other.it)
+                        foreach (MeshEdge otherEdge in other.it)
                         {
-                            if (otherEdge.gx < mc_eps_lin) continue;
+                            if (otherEdge.Length < mc_eps_lin) continue;
 
                             // The snap distance is a quarter of the shorter edge. For example,
                             // edges of 0.4 and 0.2 allow snapping up to 0.05.
-                            double maxDist = Math.Min(edge.gx / 4.0, otherEdge.gx / 4.0);
+                            double maxDist = Math.Min(edge.Length / 4.0, otherEdge.Length / 4.0);
 
-                            dist = edge.gt.apm(otherEdge.gu);
+                            dist = edge.Start.apm(otherEdge.End);
                             if (dist > mc_eps_lin && dist < maxDist)
                             {
-                                Vector2 otherDir = otherEdge.L() / otherEdge.gx;
+                                Vector2 otherDir = otherEdge.GetVector() / otherEdge.Length;
                                 // Snapping requires opposite directions and an own edge that is
                                 // not shorter than the neighbour's edge, within 1e-8.
-                                if (Math.Abs(dir.DotProduct(otherDir) + 1.0) < 0.000001 && edge.gx > otherEdge.gx - mc_eps_lin)
+                                if (Math.Abs(dir.DotProduct(otherDir) + 1.0) < 0.000001 && edge.Length > otherEdge.Length - mc_eps_lin)
                                 {
-                                    Vector2 vOwn = edge.gt.L();
-                                    Vector2 vOther = otherEdge.gu.L();
+                                    Vector2 vOwn = edge.Start.L();
+                                    Vector2 vOther = otherEdge.End.L();
                                     if (module.apv(vOwn) && other.apv(vOther) && !module.T(vOwn))
                                     {
-                                        edge.gt.apo(otherEdge.gu);
-                                        edge.apa();
-                                        foreach (XE x in edge.gt.L)
+                                        edge.Start.apo(otherEdge.End);
+                                        edge.UpdateLength();
+                                        foreach (MeshEdge x in edge.Start.Edges)
                                         {
-                                            x.apa();
+                                            x.UpdateLength();
                                         }
                                         // Other border edges of the same module that end at the
                                         // old position are moved to the same target node, so the
                                         // ring stays closed.
-                                        foreach (XE second in module.it)
+                                        foreach (MeshEdge second in module.it)
                                         {
-                                            if (!ReferenceEquals(edge, second) && second.gu.L(vOwn, 0.00001))
+                                            if (!ReferenceEquals(edge, second) && second.End.L(vOwn, 0.00001))
                                             {
-                                                second.gu.apo(otherEdge.gu);
-                                                second.apa();
-                                                foreach (XE x in second.gu.L)
+                                                second.End.apo(otherEdge.End);
+                                                second.UpdateLength();
+                                                foreach (MeshEdge x in second.End.Edges)
                                                 {
-                                                    x.apa();
+                                                    x.UpdateLength();
                                                 }
                                             }
                                         }
@@ -1200,33 +1200,33 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
 
                             // The same test is done for the other end pair: this edge's gu against
                             // the neighbour's gt.
-                            dist = edge.gu.apm(otherEdge.gt);
+                            dist = edge.End.apm(otherEdge.Start);
                             if (dist > mc_eps_lin && dist < maxDist)
                             {
-                                Vector2 otherDir = otherEdge.L() / otherEdge.gx;
-                                if (Math.Abs(dir.DotProduct(otherDir) + 1.0) < 0.000001 && edge.gx > otherEdge.gx - mc_eps_lin)
+                                Vector2 otherDir = otherEdge.GetVector() / otherEdge.Length;
+                                if (Math.Abs(dir.DotProduct(otherDir) + 1.0) < 0.000001 && edge.Length > otherEdge.Length - mc_eps_lin)
                                 {
-                                    Vector2 vOwn = edge.gu.L();
-                                    Vector2 vOther = otherEdge.gt.L();
+                                    Vector2 vOwn = edge.End.L();
+                                    Vector2 vOther = otherEdge.Start.L();
                                     if (module.apv(vOwn) && other.apv(vOther))
                                     {
                                         if (!module.T(vOwn))
                                         {
-                                            edge.gu.apo(otherEdge.gt);
-                                            edge.apa();
-                                            foreach (XE x in edge.gu.L)
+                                            edge.End.apo(otherEdge.Start);
+                                            edge.UpdateLength();
+                                            foreach (MeshEdge x in edge.End.Edges)
                                             {
-                                                x.apa();
+                                                x.UpdateLength();
                                             }
-                                            foreach (XE second in module.it)
+                                            foreach (MeshEdge second in module.it)
                                             {
-                                                if (!ReferenceEquals(edge, second) && second.gt.L(vOwn, 0.005))
+                                                if (!ReferenceEquals(edge, second) && second.Start.L(vOwn, 0.005))
                                                 {
-                                                    second.gt.apo(otherEdge.gt);
-                                                    second.apa();
-                                                    foreach (XE x in second.gu.L)
+                                                    second.Start.apo(otherEdge.Start);
+                                                    second.UpdateLength();
+                                                    foreach (MeshEdge x in second.End.Edges)
                                                     {
-                                                        x.apa();
+                                                        x.UpdateLength();
                                                     }
                                                 }
                                             }
@@ -1239,13 +1239,13 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 }
             }
 
-            invalid = new List<IE>();
-            foreach (IE e in touched)
+            invalid = new List<MeshElement>();
+            foreach (MeshElement e in touched)
             {
                 try
                 {
-                    e.M();
-                    Poly2 poly = e.L();
+                    e.UpdateEdgeLengths();
+                    Poly2 poly = e.ToPolygon();
                     if (poly.Points.Count < 3)
                     {
                         invalid.Add(e);
@@ -1264,13 +1264,13 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     invalid.Add(e);
                 }
             }
-            foreach (IE e in invalid)
+            foreach (MeshElement e in invalid)
             {
                 Elements.Remove(e);
             }
         }
 
-        private void BorderElements(out List<XE> bordNodes, out List<RV> ExtraLine)
+        private void BorderElements(out List<MeshEdge> bordNodes, out List<RV> ExtraLine)
         {
             if (isModule)
             {
@@ -1286,21 +1286,21 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             ExtraLine = api(bordNodes);
         }
 
-        private List<XE> GetBorderElementsList()
+        private List<MeshEdge> GetBorderElementsList()
         {
-            List<IE> tmpRec = new List<IE>();
-            List<XE> bordNodes = new List<XE>();
-            foreach( IE e in Elements )
+            List<MeshElement> tmpRec = new List<MeshElement>();
+            List<MeshEdge> bordNodes = new List<MeshEdge>();
+            foreach( MeshElement e in Elements )
             { 
-                foreach( XE elp in e.hd )
+                foreach( MeshEdge elp in e.Edges )
                 {
                     // Elements owning a border edge are refreshed once each, using tmpRec to avoid
                     // repeats.
-                    if (elp.gw == null)
+                    if (elp.Twin == null)
                     {
-                        if (!tmpRec.Contains(elp.gv))
+                        if (!tmpRec.Contains(elp.Element))
                         {
-                            tmpRec.Add(elp.gv);
+                            tmpRec.Add(elp.Element);
                         }        
 
                         bordNodes.Add(elp);
@@ -1308,9 +1308,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 }
             }
 
-            foreach( IE vre in tmpRec )
+            foreach( MeshElement vre in tmpRec )
             {
-                vre.M();
+                vre.UpdateEdgeLengths();
             }
             return bordNodes;
         }
@@ -1328,17 +1328,17 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             }
             atTime = false;
 
-            List<IE> tmpRec = new List<IE>();
-            List<IE> atel = new List<IE>();
+            List<MeshElement> tmpRec = new List<MeshElement>();
+            List<MeshElement> atel = new List<MeshElement>();
             foreach( RV vr in ExtraLine )
             {
-                IE elem = vr.L.gv;
+                MeshElement elem = vr.L.Element;
 
-                foreach (XE p in elem.hd)
+                foreach (MeshEdge p in elem.Edges)
                 {
-                    if (!tmpRec.Contains(p.gv))
+                    if (!tmpRec.Contains(p.Element))
                     {
-                        tmpRec.Add(p.gv);
+                        tmpRec.Add(p.Element);
                     }
                 }
 
@@ -1347,14 +1347,14 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 // piece is split instead.
                 if (Elements.IndexOf(elem) < 0)
                 {
-                    XE elpoint = null;
-                    foreach (IE rec in atel)
+                    MeshEdge elpoint = null;
+                    foreach (MeshElement rec in atel)
                     {
-                        if (rec.hi == elem.hi && rec.hh == elem.hh)
+                        if (rec.IndexU == elem.IndexU && rec.IndexV == elem.IndexV)
                         {
-                            foreach (XE point in rec.hd)
+                            foreach (MeshEdge point in rec.Edges)
                             {
-                                if (vr.L.P(point))
+                                if (vr.L.Overlaps(point))
                                 {
                                     elpoint = point;
                                     break;
@@ -1369,7 +1369,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     elem = null;
                     if (elpoint != null) 
                     {
-                        elem = elpoint.gv;
+                        elem = elpoint.Element;
                     }
                 }
 
@@ -1381,7 +1381,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 }
                 else
                 {
-                    List< IE > lnew = elem.L(vr.L, vr.il) ;
+                    List< MeshElement > lnew = elem.Split(vr.L, vr.il) ;
                     
                     // A split that returns a single element leaves Elements unchanged.
                     if(lnew.Count > 1 )
@@ -1417,22 +1417,22 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             }
 
 
-            List<IE> elementlist = new List<IE>();
+            List<MeshElement> elementlist = new List<MeshElement>();
 
             bool bChange = false;
-            foreach (IE e in Elements)
+            foreach (MeshElement e in Elements)
             {
                 try
                 {
-                    e.M();
+                    e.UpdateEdgeLengths();
 
                     bool bShortEle = false;
-                    foreach (XE rdp in e.hd)
+                    foreach (MeshEdge rdp in e.Edges)
                     {
                         // Any edge under 1e-7 marks the element. Only edges longer than 1e-7 are
                         // kept; fewer than 3 of them, or a remaining area under 1e-8, removes the
                         // element.
-                        if (rdp.gx < mc_min_eele)
+                        if (rdp.Length < mc_min_eele)
                         {
                             bShortEle = true;
                             bChange = true;
@@ -1442,25 +1442,25 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
 
                     if (bShortEle)
                     {
-                        List<XE> lpValid = new List<XE>();
-                        foreach( XE p in e.hd )
+                        List<MeshEdge> lpValid = new List<MeshEdge>();
+                        foreach( MeshEdge p in e.Edges )
                         {
-                            if (p.gx > mc_min_eele)
+                            if (p.Length > mc_min_eele)
                             {
                                 lpValid.Add(p);
                             }
                         }
                         if (lpValid.Count > 2)
                         {
-                            if (lpValid.Count != e.hd.Length)
+                            if (lpValid.Count != e.Edges.Length)
                             {
-                                e.hd = new XE[lpValid.Count];
+                                e.Edges = new MeshEdge[lpValid.Count];
                                 for (int ii = 0; ii < lpValid.Count; ii++)
                                 {
-                                    e.hd[ii] = lpValid[ii];
+                                    e.Edges[ii] = lpValid[ii];
                                 }
                             }
-                            if (Math.Abs(e.L().Area) < mc_eps_lin)
+                            if (Math.Abs(e.ToPolygon().Area) < mc_eps_lin)
                                 elementlist.Add(e);
                         }
                         else
@@ -1472,8 +1472,8 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     {
                         // For elements without short edges, the value from apb is stored in hj.
                         // Values under 1e-8 remove the element.
-                        e.hj = e.apb();
-                        if( e.hj < mc_eps_lin )
+                        e.Area = e.GetSignedArea();
+                        if( e.Area < mc_eps_lin )
                             elementlist.Add(e);
                     }
                 }
@@ -1483,13 +1483,13 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 }
             }
 
-            foreach (IE rd in elementlist)
+            foreach (MeshElement rd in elementlist)
             {
                 // The removed element is also taken out of its module's iv, so module lists never
                 // keep dropped elements.
-                if (rd.ha != null &&  rd.ha is MV )
+                if (rd.Owner != null &&  rd.Owner is MV )
                 {
-                    ((MV)rd.ha).iv.Remove(rd);
+                    ((MV)rd.Owner).iv.Remove(rd);
                 }
                 Elements.Remove(rd);
                 
@@ -1520,26 +1520,26 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Liefert für jedes auffällige Element dessen längste Kante
         /// </summary>
-        private static List<XE> GetLongestEdges(List<IE> elements, double limit, int maxCount)
+        private static List<MeshEdge> GetLongestEdges(List<MeshElement> elements, double limit, int maxCount)
         {
-            List<XE> result = new List<XE>();
-            foreach (IE e in elements)
+            List<MeshEdge> result = new List<MeshEdge>();
+            foreach (MeshElement e in elements)
             {
                 // Elements with he set and hf not set are skipped. Only elements that pass
                 // L(limit, hj) and have apc below maxCount contribute their longest edge.
-                if (e.he && !e.hf) continue;
+                if (e.Marked && !e.Enabled) continue;
 
-                if (!e.hc)
+                if (!e.Fixed)
                 {
-                    e.hj = e.apb();
-                    if (e.L(limit, e.hj) && e.apc() < maxCount)
+                    e.Area = e.GetSignedArea();
+                    if (e.IsElongated(limit, e.Area) && e.Level < maxCount)
                     {
-                        XE longest = e.hd[0];
-                        for (int idx = 1; idx < e.hd.Length; idx++)
+                        MeshEdge longest = e.Edges[0];
+                        for (int idx = 1; idx < e.Edges.Length; idx++)
                         {
-                            if (e.hd[idx].gx > longest.gx)
+                            if (e.Edges[idx].Length > longest.Length)
                             {
-                                longest = e.hd[idx];
+                                longest = e.Edges[idx];
                             }
                         }
                         result.Add(longest);
@@ -1552,22 +1552,22 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Liefert für jedes auffällige Element dessen längste Kante
         /// </summary>
-        private static List<XE> GetLongestEdges(List<IE> elements, double limit)
+        private static List<MeshEdge> GetLongestEdges(List<MeshElement> elements, double limit)
         {
-            List<XE> result = new List<XE>();
-            foreach (IE e in elements)
+            List<MeshEdge> result = new List<MeshEdge>();
+            foreach (MeshElement e in elements)
             {
-                if (!e.hc)
+                if (!e.Fixed)
                 {
-                    e.hj = e.apb();
-                    if (e.L(limit, e.hj))
+                    e.Area = e.GetSignedArea();
+                    if (e.IsElongated(limit, e.Area))
                     {
-                        XE longest = e.hd[0];
-                        for (int idx = 1; idx < e.hd.Length; idx++)
+                        MeshEdge longest = e.Edges[0];
+                        for (int idx = 1; idx < e.Edges.Length; idx++)
                         {
-                            if (e.hd[idx].gx > longest.gx)
+                            if (e.Edges[idx].Length > longest.Length)
                             {
-                                longest = e.hd[idx];
+                                longest = e.Edges[idx];
                             }
                         }
                         result.Add(longest);
@@ -1581,7 +1581,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// Sortiert die Kanten absteigend nach ihrer Länge (Shellsort)
         /// </summary>
         /// <param name="list"></param>
-        private static void SortByLengthDescending(List<XE> list)
+        private static void SortByLengthDescending(List<MeshEdge> list)
         {
             int count = list.Count;
             // This is a Shellsort with halving gaps (n/2, n/4, …, 1). It swaps while the earlier
@@ -1591,9 +1591,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 for (int idx = gap; idx < count; idx++)
                 {
                     int j = idx - gap;
-                    while (j >= 0 && list[j].gx < list[j + gap].gx)
+                    while (j >= 0 && list[j].Length < list[j + gap].Length)
                     {
-                        XE tmp = list[j];
+                        MeshEdge tmp = list[j];
                         list[j] = list[j + gap];
                         list[j + gap] = tmp;
                         j -= gap;
@@ -1607,13 +1607,13 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// </summary>
         private static void SortBorderLines( List<RV> lines, RV rv )
         {
-            XE cliner = rv.L;
-            XE cBRO = rv.il[0];
+            MeshEdge cliner = rv.L;
+            MeshEdge cBRO = rv.il[0];
 
             // The projection parameter times the edge length gives the distance of each line end
             // along the edge.
-            double CpRod = cliner.L(cBRO.gt) * cliner.gx;
-            double CpRou = cliner.L(cBRO.gu) * cliner.gx;
+            double CpRod = cliner.GetParameter(cBRO.Start) * cliner.Length;
+            double CpRou = cliner.GetParameter(cBRO.End) * cliner.Length;
 
             double mc_min_precision = mc_eps_lin * 2.0;
             double a, e, lin_min, lin_max;
@@ -1626,13 +1626,13 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             // and 0.6, ends at 0 and 1, and ends outside the edge are all rejected.
             if (e < mc_min_precision) return;
 
-            if (a > cliner.gx - mc_min_precision) return;
+            if (a > cliner.Length - mc_min_precision) return;
 
-            if (a < mc_min_precision && e > cliner.gx - mc_min_precision )
+            if (a < mc_min_precision && e > cliner.Length - mc_min_precision )
             {
                 return;
             }
-            if (a > mc_min_precision && e < cliner.gx - mc_min_precision )
+            if (a > mc_min_precision && e < cliner.Length - mc_min_precision )
             {
                 return;
             }
@@ -1647,12 +1647,12 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <param name="lin_min"></param>
         /// <param name="lin_max"></param>
         /// <returns></returns>
-        private static bool Dims(XE vr, double lin_min, double lin_max)
+        private static bool Dims(MeshEdge vr, double lin_min, double lin_max)
         {
             // The result is true when either value lies strictly between 1e-8 and the edge length
             // minus 1e-8.
-            if ((lin_min > mc_eps_lin) && (lin_min < vr.gx - mc_eps_lin) ||
-                (lin_max > mc_eps_lin) && (lin_max < vr.gx - mc_eps_lin))
+            if ((lin_min > mc_eps_lin) && (lin_min < vr.Length - mc_eps_lin) ||
+                (lin_max > mc_eps_lin) && (lin_max < vr.Length - mc_eps_lin))
             {
                 return true;
             }
@@ -1663,7 +1663,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// Sortiert die Elemente absteigend nach ihrer Höhe (Shellsort)
         /// </summary>
         /// <param name="list"></param>
-        private static void SortElementsByHeight(List<IE> list)
+        private static void SortElementsByHeight(List<MeshElement> list)
         {
             int count = list.Count;
             for (int gap = count / 2; gap > 0; gap /= 2)
@@ -1673,9 +1673,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     int j = idx - gap;
                     // The tolerance of 1e-9 stops near-equal heights from being swapped back and
                     // forth.
-                    while (j >= 0 && list[j].hk < list[j + gap].hk - 0.000000001)
+                    while (j >= 0 && list[j].Value < list[j + gap].Value - 0.000000001)
                     {
-                        IE tmp = list[j];
+                        MeshElement tmp = list[j];
                         list[j] = list[j + gap];
                         list[j + gap] = tmp;
                         j -= gap;
@@ -1687,7 +1687,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Sortiert Elemente und zugehörige Kanten absteigend nach der Kantenlänge (Shellsort)
         /// </summary>
-        private static void SortPairsByLength(List<IE> elements, List<XE> edges)
+        private static void SortPairsByLength(List<MeshElement> elements, List<MeshEdge> edges)
         {
             int count = elements.Count;
             for (int gap = count / 2; gap > 0; gap /= 2)
@@ -1697,12 +1697,12 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     int j = idx - gap;
                     // Elements and edges are swapped together so that index i in both lists keeps
                     // referring to the same pair.
-                    while (j >= 0 && edges[j].gx < edges[j + gap].gx - 0.000001)
+                    while (j >= 0 && edges[j].Length < edges[j + gap].Length - 0.000001)
                     {
-                        IE tmpElement = elements[j];
+                        MeshElement tmpElement = elements[j];
                         elements[j] = elements[j + gap];
                         elements[j + gap] = tmpElement;
-                        XE tmpEdge = edges[j];
+                        MeshEdge tmpEdge = edges[j];
                         edges[j] = edges[j + gap];
                         edges[j + gap] = tmpEdge;
                         j -= gap;
@@ -1714,24 +1714,24 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Berechnet die Kantenlängen neu und verbindet gleiche Kanten verschiedener Elemente
         /// </summary>
-        private void LinkNodes(List<IE> elements)
+        private void LinkNodes(List<MeshElement> elements)
         {
-            List<XE> nodes;
+            List<MeshEdge> nodes;
             if (isModule)
             {
                 string text = string.Format(TF.L(32480), Resources.Strings.meshMeshing, elements.Count, Resources.Strings.meshElements);
                 SendMeshInfo(TF.L(31975), text);
             }
 
-            nodes = new List<XE>();
-            foreach( IE vp in elements )
+            nodes = new List<MeshEdge>();
+            foreach( MeshElement vp in elements )
             {
-                foreach( XE vpl in vp.hd )
+                foreach( MeshEdge vpl in vp.Edges )
                 {
                     // All links are cleared and the lengths recomputed first, because nodes may
                     // have moved since the last link.
-                    vpl.gw = null;
-                    vpl.gx = vpl.gu.apm( vpl.gt );
+                    vpl.Twin = null;
+                    vpl.Length = vpl.End.apm( vpl.Start );
                     nodes.Add(vpl);
                 }
             }
@@ -1739,20 +1739,20 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             // Outside module mode, each edge scans the shrinking list of unmatched edges.
             if (!isModule)
             {
-                XE ze = null;
-                List<XE> list2 = new List<XE>(nodes);
-                foreach( XE bn in nodes )
+                MeshEdge ze = null;
+                List<MeshEdge> list2 = new List<MeshEdge>(nodes);
+                foreach( MeshEdge bn in nodes )
                 {
                     ze = null;
-                    if (bn.gw == null)
+                    if (bn.Twin == null)
                     {
-                        foreach (XE zc in list2)
+                        foreach (MeshEdge zc in list2)
                         {
-                            if (bn.L(zc, 0.0000001))
+                            if (bn.IsReverseOf(zc, 0.0000001))
                             {
                                 ze = zc;
-                                bn.gw = zc;
-                                zc.gw = bn;
+                                bn.Twin = zc;
+                                zc.Twin = bn;
                                 break;
                             }
                         }
@@ -1775,16 +1775,16 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     if ((iCount = iCount + 1) % iMod == 0) 
                         SendMeshInfo(TF.L(31975), string.Format(TF.L(32233), iCount));
 
-                    if (nodes[idx].gw == null)
+                    if (nodes[idx].Twin == null)
                     {
-                        XE zp1 = nodes[idx];
+                        MeshEdge zp1 = nodes[idx];
                         for (int idx2 = idx + 1; idx2 < cnt; idx2++ )
                         {
-                            XE zp2 = nodes[idx2];
-                            if (zp1.L(zp2, 0.0000001))
+                            MeshEdge zp2 = nodes[idx2];
+                            if (zp1.IsReverseOf(zp2, 0.0000001))
                             {
-                                zp1.gw = zp2;
-                                zp2.gw = zp1;
+                                zp1.Twin = zp2;
+                                zp2.Twin = zp1;
                                 break;
                             }
                         }
@@ -1840,9 +1840,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             // 1-based there.
             node.ik = Knoten.Count;
             // A newly added node starts with an empty L list. Edges are registered again later.
-            if (node.L != null)
+            if (node.Edges != null)
             {
-                node.L.Clear();
+                node.Edges.Clear();
             }
             Knoten.Add(node);
             return node;
@@ -1851,7 +1851,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Liefert den vorhandenen gleichen Knoten (zuerst im Modul des Elements) oder nimmt den Knoten neu auf
         /// </summary>
-        public BV GetOrAddNode(IE element, BV node)
+        public BV GetOrAddNode(MeshElement element, BV node)
         {
             // Nodes with ih set, or ii true, are always searched globally and never in the module
             // cache.
@@ -1859,7 +1859,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             {
                 return GetOrAddNode(node);
             }
-            MV module = element.ha as MV;
+            MV module = element.Owner as MV;
             if (module == null)
             {
                 return GetOrAddNode(node);
@@ -1881,9 +1881,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 }
             }
             node.ik = Knoten.Count;
-            if (node.L != null)
+            if (node.Edges != null)
             {
-                node.L.Clear();
+                node.Edges.Clear();
             }
             Knoten.Add(node);
             module.iu.Add(node);
@@ -1903,9 +1903,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 }
             }
             node.ik = Knoten.Count;
-            if (node.L != null)
+            if (node.Edges != null)
             {
-                node.L.Clear();
+                node.Edges.Clear();
             }
             Knoten.Add(node);
             return node;
@@ -1918,32 +1918,32 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
 
         public virtual HeatConduction2D CreateHeatConduction(FE detail)
         {
-            List<XE> borderNodes = null;
+            List<MeshEdge> borderNodes = null;
             return T(detail, true, out borderNodes);
         }
 
         /// <summary>
         /// Überträgt die Randkanten als Randbedingungen an den Löser und beschriftet die Randelemente
         /// </summary>
-        internal static void SetBoundaries(List<NE> boundaries, HeatConduction2D heat, List<XE> borderNodes, bool lettering)
+        internal static void SetBoundaries(List<NE> boundaries, HeatConduction2D heat, List<MeshEdge> borderNodes, bool lettering)
         {
-            List<XE> unassigned = new List<XE>();
+            List<MeshEdge> unassigned = new List<MeshEdge>();
             int boundaryNo, lineNo;
             foreach (NE boundary in boundaries)
             {
                 boundary.gq.Clear();
             }
-            foreach (XE edge in borderNodes)
+            foreach (MeshEdge edge in borderNodes)
             {
                 double tolerance = 0.0005;
                 // The match tolerance is 0.0005, or half the edge length when that exceeds 1.5
                 // times the length. For example, an edge of 0.0002 gets a tolerance of 0.0001.
-                if (tolerance > edge.gx * 1.5)
+                if (tolerance > edge.Length * 1.5)
                 {
-                    tolerance = edge.gx * 0.5;
+                    tolerance = edge.Length * 0.5;
                 }
-                Vector2 p1 = edge.gt.L();
-                Vector2 p2 = edge.gu.L();
+                Vector2 p1 = edge.Start.L();
+                Vector2 p2 = edge.End.L();
                 NE found = FindBoundary(boundaries, p1, p2, tolerance);
                 if (found != null)
                 {
@@ -1962,9 +1962,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             lineNo = 1;
             if (unassigned.Count > 0)
             {
-                foreach (XE edge in unassigned)
+                foreach (MeshEdge edge in unassigned)
                 {
-                    heat.ExternStep004_SetBoundary(lineNo++, boundaryNo, edge.gt.ik + 1, edge.gu.ik + 1, 2, 0.0, 0.0);
+                    heat.ExternStep004_SetBoundary(lineNo++, boundaryNo, edge.Start.ik + 1, edge.End.ik + 1, 2, 0.0, 0.0);
                 }
                 boundaryNo++;
             }
@@ -1995,9 +1995,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 if (boundary.gq.Count > 0)
                 {
                     boundary.gr = boundaryNo;
-                    foreach (XE edge in boundary.gq)
+                    foreach (MeshEdge edge in boundary.gq)
                     {
-                        heat.ExternStep004_SetBoundary(lineNo++, boundaryNo, edge.gt.ik + 1, edge.gu.ik + 1, boundary.go, boundary.gp, boundary.M);
+                        heat.ExternStep004_SetBoundary(lineNo++, boundaryNo, edge.Start.ik + 1, edge.End.ik + 1, boundary.go, boundary.gp, boundary.M);
                     }
                     if (element != null && lettering)
                     {
@@ -2011,7 +2011,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Referenziert alle Elementknoten global und zählt die Dreiecke
         /// </summary>
-        private int ReferenceNodes(List<XE> bordNodes)
+        private int ReferenceNodes(List<MeshEdge> bordNodes)
         {
             if (isModule)
             {
@@ -2021,12 +2021,12 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             int triangles = 0;
             if (!isModule)
             {
-                foreach (IE e in Elements)
+                foreach (MeshElement e in Elements)
                 {
-                    foreach (XE xe in e.hd)
+                    foreach (MeshEdge xe in e.Edges)
                     {
-                        xe.gt = GetOrAddNode(xe.gt);
-                        if (xe.gw == null)
+                        xe.Start = GetOrAddNode(xe.Start);
+                        if (xe.Twin == null)
                         {
                             bordNodes.Add(xe);
                         }
@@ -2034,24 +2034,24 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     // Each edge's end is set to the start of the next edge, and the last edge
                     // closes back to the first. This keeps the ring consistent after the starts
                     // were replaced by shared nodes.
-                    for (int idx = 1; idx < e.hd.Length; idx++)
+                    for (int idx = 1; idx < e.Edges.Length; idx++)
                     {
-                        e.hd[idx - 1].gu = e[idx].gt;
+                        e.Edges[idx - 1].End = e[idx].Start;
                     }
-                    e.hd[e.hd.Length - 1].gu = e.hd[0].gt;
+                    e.Edges[e.Edges.Length - 1].End = e.Edges[0].Start;
                     // A quad counts as two triangles, which matches the split in SetElement. Any
                     // other edge count throws.
-                    if (e.hd.Length == 3)
+                    if (e.Edges.Length == 3)
                     {
                         triangles++;
                     }
-                    else if (e.hd.Length == 4)
+                    else if (e.Edges.Length == 4)
                     {
                         triangles += 2;
                     }
                     else
                     {
-                        throw new Exception(TF.L(32696) + e.hd.Length.ToString());
+                        throw new Exception(TF.L(32696) + e.Edges.Length.ToString());
                     }
                 }
             }
@@ -2063,32 +2063,32 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 {
                     m.iu.Clear();
                 }
-                foreach (IE e in Elements)
+                foreach (MeshElement e in Elements)
                 {
-                    foreach (XE xe in e.hd)
+                    foreach (MeshEdge xe in e.Edges)
                     {
-                        xe.gt = GetOrAddNode(e, xe.gt);
-                        if (xe.gw == null)
+                        xe.Start = GetOrAddNode(e, xe.Start);
+                        if (xe.Twin == null)
                         {
                             bordNodes.Add(xe);
                         }
                     }
-                    for (int idx = 1; idx < e.hd.Length; idx++)
+                    for (int idx = 1; idx < e.Edges.Length; idx++)
                     {
-                        e.hd[idx - 1].gu = e[idx].gt;
+                        e.Edges[idx - 1].End = e[idx].Start;
                     }
-                    e.hd[e.hd.Length - 1].gu = e.hd[0].gt;
-                    if (e.hd.Length == 3)
+                    e.Edges[e.Edges.Length - 1].End = e.Edges[0].Start;
+                    if (e.Edges.Length == 3)
                     {
                         triangles++;
                     }
-                    else if (e.hd.Length == 4)
+                    else if (e.Edges.Length == 4)
                     {
                         triangles += 2;
                     }
                     else
                     {
-                        throw new Exception(TF.L(32696) + e.hd.Length.ToString());
+                        throw new Exception(TF.L(32696) + e.Edges.Length.ToString());
                     }
                     if ((iCount = iCount + 1) % iPart == 0)
                     {
@@ -2102,36 +2102,36 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Referenziert alle Elementknoten global mit Toleranz und zählt die Dreiecke
         /// </summary>
-        private int ReferenceNodes(List<XE> bordNodes, double tolerance)
+        private int ReferenceNodes(List<MeshEdge> bordNodes, double tolerance)
         {
             Knoten.Clear();
             int triangles = 0;
-            foreach (IE e in Elements)
+            foreach (MeshElement e in Elements)
             {
-                foreach (XE xe in e.hd)
+                foreach (MeshEdge xe in e.Edges)
                 {
-                    xe.gt = GetOrAddNode(xe.gt, tolerance);
-                    if (xe.gw == null)
+                    xe.Start = GetOrAddNode(xe.Start, tolerance);
+                    if (xe.Twin == null)
                     {
                         bordNodes.Add(xe);
                     }
                 }
-                for (int idx = 1; idx < e.hd.Length; idx++)
+                for (int idx = 1; idx < e.Edges.Length; idx++)
                 {
-                    e.hd[idx - 1].gu = e[idx].gt;
+                    e.Edges[idx - 1].End = e[idx].Start;
                 }
-                e.hd[e.hd.Length - 1].gu = e.hd[0].gt;
-                if (e.hd.Length == 3)
+                e.Edges[e.Edges.Length - 1].End = e.Edges[0].Start;
+                if (e.Edges.Length == 3)
                 {
                     triangles++;
                 }
-                else if (e.hd.Length == 4)
+                else if (e.Edges.Length == 4)
                 {
                     triangles += 2;
                 }
                 else
                 {
-                    throw new Exception(TF.L(32696) + e.hd.Length.ToString());
+                    throw new Exception(TF.L(32696) + e.Edges.Length.ToString());
                 }
             }
             return triangles;
@@ -2163,36 +2163,36 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Überträgt ein Element als ein oder zwei Dreiecke an den Löser
         /// </summary>
-        private static void SetElement(HeatConduction2D heat, int material, ref int index, IE element, FE detail, bool flag)
+        private static void SetElement(HeatConduction2D heat, int material, ref int index, MeshElement element, FE detail, bool flag)
         {
-            if (element.hd.Length == 3)
+            if (element.Edges.Length == 3)
             {
-                heat.ExternStep004_SetElement(index++, element.hd[0].gt.ik + 1, element.hd[1].gt.ik + 1, element.hd[2].gt.ik + 1, material, flag);
+                heat.ExternStep004_SetElement(index++, element.Edges[0].Start.ik + 1, element.Edges[1].Start.ik + 1, element.Edges[2].Start.ik + 1, material, flag);
                 // hb records the solver index or indices of the triangles created from this
                 // element.
-                element.hb = new VE(index - 1);
+                element.Tag = new VE(index - 1);
                 return;
             }
-            if (element.hd.Length == 4)
+            if (element.Edges.Length == 4)
             {
-                // The two diagonals are node 0 to node 2 and node 1 to node 3 (hd[0].gu is node
+                // The two diagonals are node 0 to node 2 and node 1 to node 3 (hd[0].End is node
                 // 1). The shorter one splits the quad, and ties within 1e-4 go to the 0–2
                 // diagonal.
-                double diagonal1 = element.hd[0].gt.apm(element.hd[2].gt);
-                double diagonal2 = element.hd[0].gu.apm(element.hd[2].gu);
+                double diagonal1 = element.Edges[0].Start.apm(element.Edges[2].Start);
+                double diagonal2 = element.Edges[0].End.apm(element.Edges[2].End);
                 if (diagonal1 < diagonal2 + 0.0001)
                 {
-                    heat.ExternStep004_SetElement(index++, element.hd[0].gt.ik + 1, element.hd[1].gt.ik + 1, element.hd[2].gt.ik + 1, material, flag);
-                    heat.ExternStep004_SetElement(index++, element.hd[2].gt.ik + 1, element.hd[3].gt.ik + 1, element.hd[0].gt.ik + 1, material, flag);
-                    element.hb = new VE(index - 2, index - 1);
+                    heat.ExternStep004_SetElement(index++, element.Edges[0].Start.ik + 1, element.Edges[1].Start.ik + 1, element.Edges[2].Start.ik + 1, material, flag);
+                    heat.ExternStep004_SetElement(index++, element.Edges[2].Start.ik + 1, element.Edges[3].Start.ik + 1, element.Edges[0].Start.ik + 1, material, flag);
+                    element.Tag = new VE(index - 2, index - 1);
                     return;
                 }
-                heat.ExternStep004_SetElement(index++, element.hd[0].gt.ik + 1, element.hd[1].gt.ik + 1, element.hd[3].gt.ik + 1, material, flag);
-                heat.ExternStep004_SetElement(index++, element.hd[1].gt.ik + 1, element.hd[2].gt.ik + 1, element.hd[3].gt.ik + 1, material, flag);
-                element.hb = new VE(index - 2, index - 1);
+                heat.ExternStep004_SetElement(index++, element.Edges[0].Start.ik + 1, element.Edges[1].Start.ik + 1, element.Edges[3].Start.ik + 1, material, flag);
+                heat.ExternStep004_SetElement(index++, element.Edges[1].Start.ik + 1, element.Edges[2].Start.ik + 1, element.Edges[3].Start.ik + 1, material, flag);
+                element.Tag = new VE(index - 2, index - 1);
                 return;
             }
-            throw new Exception(TF.L(32696) + element.hd.Length.ToString());
+            throw new Exception(TF.L(32696) + element.Edges.Length.ToString());
         }
 
         private class returnValues

@@ -1,0 +1,232 @@
+using System;
+using System.Collections.Generic;
+using A;
+using Brivelin.CyMath;
+using Brivelin.CyMath.Geo2D;
+using DraraLio;
+using DraraLio.FemMath;
+
+namespace Brivelin.PlugIns.PsiTherm.Mesh
+{
+    internal partial class Mesh2D
+    {
+        /// <summary>
+        /// Prepares the zones for meshing: each zone's element size (its MaxElementSize, else a
+        /// fortieth of the detail's extent), and its rings: its contours with the corners of every
+        /// other zone that lie on them, each piece divided into equal parts no longer than the
+        /// smaller element size of the zones on it. Zones that share a border thus get the same
+        /// points on it.
+        /// </summary>
+        protected void O()
+        {
+            BBox2 all = null;
+            foreach (MV m in Modules)
+            {
+                m.im = this;
+                BBox2 box = m.Box();
+                if (box == null)
+                {
+                    continue;
+                }
+                if (all == null)
+                {
+                    all = new BBox2(box);
+                }
+                else
+                {
+                    all.min.x = Math.Min(all.min.x, box.min.x);
+                    all.min.y = Math.Min(all.min.y, box.min.y);
+                    all.max.x = Math.Max(all.max.x, box.max.x);
+                    all.max.y = Math.Max(all.max.y, box.max.y);
+                }
+            }
+            if (all == null)
+            {
+                return;
+            }
+            double size = Math.Max(all.max.x - all.min.x, all.max.y - all.min.y) / 40.0;
+            List<Vector2> corners = new List<Vector2>();
+            foreach (MV m in Modules)
+            {
+                m.iz = m.io.MaxElementSize > mc_min_eele ? m.io.MaxElementSize : size;
+                foreach (Poly2Ex polygon in m.ip)
+                {
+                    foreach (Poly2 contour in polygon.Contours)
+                    {
+                        foreach (Vector2 corner in contour.Points)
+                        {
+                            corners.Add(corner);
+                        }
+                    }
+                }
+            }
+            foreach (MV m in Modules)
+            {
+                m.Rings.Clear();
+                foreach (Poly2Ex polygon in m.ip)
+                {
+                    foreach (Poly2 contour in polygon.Contours)
+                    {
+                        List<Vector2> ring = new List<Vector2>();
+                        int count = contour.Points.Count;
+                        for (int i = 0; i < count; i++)
+                        {
+                            Vector2 a = contour.Points[i];
+                            Vector2 b = contour.Points[(i + 1) % count];
+                            double length = a.GetDistanceTo(b);
+                            if (length < mc_tol_node)
+                            {
+                                continue;
+                            }
+                            List<double> stops = new List<double>();
+                            stops.Add(0.0);
+                            foreach (Vector2 c in corners)
+                            {
+                                double t = ((c.x - a.x) * (b.x - a.x) + (c.y - a.y) * (b.y - a.y)) / (length * length);
+                                if (t * length > mc_tol_node && (1.0 - t) * length > mc_tol_node && MV.SegmentDistance(c, a, b) < mc_tol_node)
+                                {
+                                    stops.Add(t);
+                                }
+                            }
+                            stops.Sort();
+                            stops.Add(1.0);
+                            for (int s = 0; s + 1 < stops.Count; s++)
+                            {
+                                double piece = (stops[s + 1] - stops[s]) * length;
+                                if (piece < mc_tol_node)
+                                {
+                                    continue;
+                                }
+                                Vector2 from = new Vector2(a.x + (b.x - a.x) * stops[s], a.y + (b.y - a.y) * stops[s]);
+                                Vector2 to = new Vector2(a.x + (b.x - a.x) * stops[s + 1], a.y + (b.y - a.y) * stops[s + 1]);
+                                double h = m.iz;
+                                Vector2 middle = new Vector2((from.x + to.x) / 2, (from.y + to.y) / 2);
+                                foreach (MV other in Modules)
+                                {
+                                    if (!ReferenceEquals(other, m) && other.apv(middle))
+                                    {
+                                        h = Math.Min(h, other.iz);
+                                    }
+                                }
+                                int parts = Math.Max(1, (int)Math.Ceiling(piece / h - 1e-09));
+                                for (int k = 0; k < parts; k++)
+                                {
+                                    ring.Add(new Vector2(from.x + (to.x - from.x) * k / parts, from.y + (to.y - from.y) * k / parts));
+                                }
+                            }
+                        }
+                        if (ring.Count > 2)
+                        {
+                            m.Rings.Add(ring);
+                        }
+                    }
+                }
+            }
+        }
+
+        /// <summary>
+        /// The border edges on which border edges of other elements lie, running the other way
+        /// without being the same edge (a node of the neighbour inside the edge): each with those
+        /// edges, where one end of the first lies inside the edge.
+        /// </summary>
+        private List<RV> api(List<MeshEdge> bordNodes)
+        {
+            List<RV> lines = new List<RV>();
+            foreach (MeshEdge edge in bordNodes)
+            {
+                if (edge.Length < mc_eps_lin)
+                {
+                    continue;
+                }
+                List<MeshEdge> onEdge = new List<MeshEdge>();
+                foreach (MeshEdge other in bordNodes)
+                {
+                    if (ReferenceEquals(other, edge) || ReferenceEquals(other.Element, edge.Element))
+                    {
+                        continue;
+                    }
+                    if (edge.OverlapsOpposite(other) && !edge.IsReverseOf(other, mc_tol_node))
+                    {
+                        onEdge.Add(other);
+                    }
+                }
+                if (onEdge.Count == 0)
+                {
+                    continue;
+                }
+                onEdge.Sort((x, y) => edge.GetParameter(x.End).CompareTo(edge.GetParameter(y.End)));
+                SortBorderLines(lines, new RV(edge, onEdge));
+            }
+            return lines;
+        }
+
+        /// <summary>
+        /// Counts the elements that are too slender (longest edge over height at least limit, refined
+        /// fewer than maxCountEleAtLine times); with withTransform their longest edges are bisected
+        /// (with the neighbours across them) and the mesh is linked again.
+        /// </summary>
+        private int H(List<MeshElement> elements, bool withTransform, double limit, int maxCountEleAtLine)
+        {
+            List<MeshEdge> longest = GetLongestEdges(elements, limit, maxCountEleAtLine);
+            if (withTransform && longest.Count > 0)
+            {
+                List<MeshElement> created = new List<MeshElement>();
+                List<MeshElement> touched = new List<MeshElement>();
+                foreach (MeshEdge edge in longest)
+                {
+                    MeshElement.Refine(edge, created, touched);
+                }
+                elements.AddRange(created);
+                AssignElementsToModules();
+                LinkNodes(Elements);
+            }
+            return longest.Count;
+        }
+
+        /// <summary>The mesh's node at the place of node (node itself, numbered, where there is none).</summary>
+        internal BV H(BV node)
+        {
+            return GetOrAddNode(node);
+        }
+
+        /// <summary>
+        /// Hands the mesh on to 015's FEM solver: the nodes, one material a zone (its conductivity,
+        /// x and y where it is orthotropic), the elements as triangles and the border edges with the
+        /// boundary lines of the calculation (Boundaries for the psi value, SubBoundaries for the f
+        /// value; edges on none are adiabatic).
+        /// </summary>
+        private HeatConduction2D T(FE detail, bool lettering, out List<MeshEdge> borderNodes)
+        {
+            borderNodes = new List<MeshEdge>();
+            AssignElementsToModules();
+            LinkNodes(Elements);
+            int triangles = ReferenceNodes(borderNodes);
+            HeatConduction2D heat = new HeatConduction2D(StiffnessMatrixBase.SolverType.solv_default);
+            heat.ExternStep001_Init(Knoten.Count, triangles, Modules.Count, borderNodes.Count);
+            heat.ExternStep001_InitBoundaryTable();
+            foreach (BV node in Knoten)
+            {
+                heat.ExternStep002_SetNodeCoord(node.ik + 1, node.M, node.P);
+            }
+            int index = 1;
+            for (int i = 0; i < Modules.Count; i++)
+            {
+                MV m = Modules[i];
+                if (m.io.IsOrthotropic)
+                {
+                    heat.ExternStep003_SetMaterial(i + 1, m.io.Lambda, m.io.LambdaY);
+                }
+                else
+                {
+                    heat.ExternStep003_SetMaterial(i + 1, m.io.LambdaMaterial);
+                }
+                foreach (MeshElement element in m.iv)
+                {
+                    SetElement(heat, i + 1, ref index, element, detail, false);
+                }
+            }
+            SetBoundaries(detail == FE.M ? SubBoundaries : Boundaries, heat, borderNodes, lettering);
+            return heat;
+        }
+    }
+}
