@@ -22,7 +22,13 @@ namespace Brivelin.CyCore
       // names of another version the 013 files use
       Background,
       CursorObject,
-      Wireframe
+      Wireframe,
+      // names of another version 006 uses
+      WorkPlaneChange = InvalidateView,
+      UpdateCursor = ReplaceCursor,
+      // names of another version 010 uses
+      Other = InvalidateView,
+      Repaint = InvalidateView
    }
 
 }

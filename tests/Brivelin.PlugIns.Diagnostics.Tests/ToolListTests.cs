@@ -3,7 +3,7 @@ using System.Drawing;
 using System.Linq;
 using System.Reflection;
 using Brivelin.CyCore.Settings;
-using Brivelin.PlugIns.Graphics2D.Tests;
+using Brivelin.CyCore.Tests;
 using Infragistics.Win.UltraWinDataSource;
 using Infragistics.Win.UltraWinToolbars;
 using Xunit;
@@ -29,6 +29,7 @@ namespace Brivelin.PlugIns.Diagnostics.Tests
             host.MDIToolBarManager.Tools.Add(hidden);
             host.ToolbarSettings["save"] = eToolBarSetting.visible;
             host.ToolbarSettings["snap"] = eToolBarSetting.disable_tooltip;
+            DocBrowserTests.ClearMainWindow();
             Brivelin.CyCore.Application.MDIParent = host;
 
             using (ToolShowTest list = new ToolShowTest())

@@ -10,6 +10,10 @@ namespace Brivelin.CyGUI.Base
         // names of another version the 013 files use
         Overview,
         RuntimeOnly,
-        ModalDialog
+        ModalDialog,
+        // name of another version 006 uses
+        singlePageMode,
+        // names of another version 010 uses
+        Singular = singlePageMode
 	}
 }

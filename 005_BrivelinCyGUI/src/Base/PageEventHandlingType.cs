@@ -72,6 +72,22 @@ namespace Brivelin.CyGUI.Base
         PROCESS_ONLY_CURRENT_PAGE = SelectedPageDataObject,
         // names of another version 002 uses
         OnOk = OnButtonApply,
-        OnCancel = Discard
+        OnCancel = Discard,
+        // names of another version 006 uses
+        Dialog,
+        CopyAndSet,
+        CopyOnly,
+        SetOnly,
+        // names of another version 010 uses
+        AfterDataChange = ApplyDataChanged,
+        Changing = ValueChange,
+        Add,
+        Subtract,
+        Copy,
+        MouseDown,
+        OnButtonClickOrScroll,
+        SC_BIND,
+        UPDATE_DIALOG,
+        Uses
 	}
 }

@@ -12,6 +12,10 @@ namespace Brivelin.CyGUI.Drawing
         LinearGradient,
         PathGradient,
         CustomHatch,
-        SecondColor
+        SecondColor,
+        // name of another version 006 uses
+        NoFill = Empty,
+        // names of another version 010 uses
+        SOLID = Solid
 	}
 }

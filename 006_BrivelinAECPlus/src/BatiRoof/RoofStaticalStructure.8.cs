@@ -23,7 +23,7 @@ namespace Brivelin.AECPlus.BatiRoof
             try
             {
                 Brivelin.CyNcStruct.Lib3D.RayXYZArray atypAngle, atypValley;
-                if (GetRayElements(out atypAngle, out atypValley) == false)
+                if (CollectEdgeRays(out atypAngle, out atypValley) == false)
                 {
                     return;
                 }
@@ -45,7 +45,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     // Beams are matched only against the hip rays from GetRayElements. A beam
                     // whose edge is no longer found is flagged as manual so its geometry stays as
                     // it is, and it is left out of every later pass.
-                    GarmeZo.GarmeZoEdge edge = this.GetReference(itemBeam.EdgeCoords, atypAngle, null);
+                    GarmeZo.GarmeZoEdge edge = this.FindNearestEdge(itemBeam.EdgeCoords, atypAngle, null);
                     if (edge != null)
                     {
                         // The edge is parked on the first point's Tag so the next loop can read it
@@ -101,7 +101,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     {
                         if (itemBeam.IsManuel(ComponentManuelFlags.geometrical) == false)
                         {
-                            this.HangeTrimmerJoinUp(edge, itemBeam);
+                            this.PlaceEdgeSaws(edge, itemBeam);
                         }
                     }
                     if (progress != null)
@@ -133,7 +133,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     // Valley boards are matched against the valley rays, not the hip rays, and
                     // follow the same three-pass scheme as the beams.
-                    GarmeZo.GarmeZoEdge edge = this.GetReference(itemBoard, itemBoard.EdgeCoords, atypValley);
+                    GarmeZo.GarmeZoEdge edge = this.FindValleyBoardEdge(itemBoard, itemBoard.EdgeCoords, atypValley);
                     if (edge != null)
                     {
                         itemBoard.EdgeCoords.p1.Tag = edge;
@@ -158,7 +158,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                             // The dormer vertices that are roof edges get the same node as the
                             // board, so they resolve to this board later.
-                            Brivelin.CyMath.Collections.Vector3List vertices = Brivelin.AECPlus.Elements.Beams.BeamValleyBoard.GetDormerVertices(edge, edge.Info.ParentSurface);
+                            Brivelin.CyMath.Collections.Vector3List vertices = Brivelin.AECPlus.Elements.Beams.BeamValleyBoard.GetEqualizeDegreeLines(edge, edge.Info.ParentSurface);
                             if (vertices != null)
                             {
                                 for (int i = 0; i < vertices.Count; i++)
@@ -200,7 +200,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     {
                         if (itemBoard.IsManuel(ComponentManuelFlags.geometrical) == false)
                         {
-                            this.HangeTrimmerJoinUp(edge, itemBoard);
+                            this.PlaceEdgeSaws(edge, itemBoard);
                         }
                     }
                     if (progress != null)
@@ -443,7 +443,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     // A new joint takes the properties for the reference's beam type together with
                     // the referenced node.
-                    AECPlus.Elements.Beams.BaseNcBeamProperties beamProperties = new AECPlus.Elements.Beams.BaseNcBeamProperties(AECPlus.Elements.Beams.BeamTrimmerJoint.GetBeamProperties(paElement, pGaubenRefVerweiss.mpBeamType), pGaubenRefVerweiss.mpNcComponent);
+                    AECPlus.Elements.Beams.BaseNcBeamProperties beamProperties = new AECPlus.Elements.Beams.BaseNcBeamProperties(AECPlus.Elements.Beams.BeamTrimmerJoint.GetDefaultProperties(paElement, pGaubenRefVerweiss.mpBeamType), pGaubenRefVerweiss.mpNcComponent);
                     AECPlus.Elements.Beams.BeamTrimmerJoint pBeam = new AECPlus.Elements.Beams.BeamTrimmerJoint(paElement.Document, beamProperties);
 
                     pBeam.Document = paElement.Document;
@@ -481,7 +481,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 }
                 else
                 {
-                    AECPlus.Elements.Beams.BaseNcBeamProperties beamProperties = new AECPlus.Elements.Beams.BaseNcBeamProperties(AECPlus.Elements.Beams.BeamTrimmerJoint.GetBeamProperties(paElement, pGaubenRefVerweiss.mpBeamType), pGaubenRefVerweiss.mpNcComponent);
+                    AECPlus.Elements.Beams.BaseNcBeamProperties beamProperties = new AECPlus.Elements.Beams.BaseNcBeamProperties(AECPlus.Elements.Beams.BeamTrimmerJoint.GetDefaultProperties(paElement, pGaubenRefVerweiss.mpBeamType), pGaubenRefVerweiss.mpNcComponent);
                     AECPlus.Elements.Beams.BeamTrimmerJoint pBeam = new AECPlus.Elements.Beams.BeamTrimmerJoint(paElement.Document, beamProperties);
 
                     pBeam.Document = paElement.Document;
@@ -592,7 +592,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                 foreach (AECPlus.Elements.Beams.BeamTrimmerJoint pBeam in pCollBeams)
                 {
-                    if (pBeam.HasReferenceToReplacement(pElement as Brivelin.CyAEC.Elements.IAECElement))
+                    if (pBeam.HasReferenceToReplacement(pElement))
                     {
                         Brivelin.CyNcStruct.NcAttribute ncBoardPptRef = pBeam.Bough.Attributes.Find(A.SL.L(216970));
                         Brivelin.CyNcStruct.NcAttribute ncLevelAttrRef = pBoardNodeLevel.Attributes.Find(A.SL.L(216970));

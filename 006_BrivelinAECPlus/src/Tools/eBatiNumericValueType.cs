@@ -12,5 +12,12 @@ public enum eBatiNumericValueType
 {
     Nothing,
     Angle,
-    Length
+    Length,
+    // names of another version (001's scale dialogs): plain numbers and lengths in metres
+    Common = Nothing,
+    None = Nothing,
+    AbsoluteValue = Nothing,
+    GeoLenMeter = Length,
+    // name of another version 010 uses
+    Value = Nothing
 }

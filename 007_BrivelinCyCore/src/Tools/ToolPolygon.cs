@@ -32,7 +32,12 @@ namespace Brivelin.CyCore.Tools
         public enum PolyType
         {
             Open,
-            Closed
+            Closed,
+            // name of another version 006 uses
+            None,
+            // names of another version 010 uses
+            Polygon = Closed,
+            PolygonOpen = Open
         }
 
         #endregion
