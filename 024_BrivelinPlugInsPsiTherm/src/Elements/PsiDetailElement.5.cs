@@ -121,11 +121,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 switch (this.PsiProps.CalcType)
                 {
                     case ePsiThermTypeOfCalculation.psiValue: // PsiValue calculation
-                        femHeat = this.mesh2D.CreateHeatFem(HeatFemType.PsiValue);
+                        femHeat = this.mesh2D.CreateHeatConduction(A.FE.L);
                         resultsPsiCalc = new ResultPsiValuesClass();
                         break;
                     case ePsiThermTypeOfCalculation.fValue: // F-Value calculation
-                        femHeat = this.mesh2D.CreateHeatFem(HeatFemType.FValue);
+                        femHeat = this.mesh2D.CreateHeatConduction(A.FE.M);
                         resultsFValCalc = new ResultFValuesClass();
                         break;
                 }
