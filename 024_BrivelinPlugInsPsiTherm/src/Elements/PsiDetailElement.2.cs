@@ -235,7 +235,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 			bool result;
 			try
 			{
-				if (PsiProps.CalcType == ePsiThermTypeOfCalculation.Psi)
+				if (PsiProps.CalcType == ePsiThermTypeOfCalculation.psiValue)
 				{
 					if (!PsiProps.CalcWithMultiTemp)
 					{

@@ -139,7 +139,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                         }
                     }
                     // The sum line is printed later only when no exside boundary exists.
-                    if (be.typ == (int)BoundaryType.exside)
+                    if (be.typ == (int)BoundaryType.outside)
                         bBCFound = true;
                 }
             }
@@ -183,8 +183,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
 
                 switch (bp.BoundType)
                 {
-                    case Boundarys.BoundaryType.inside:
-                    case Boundarys.BoundaryType.insideFree:
+                    case BoundaryType.inside:
+                    case BoundaryType.insideFree:
                         if (be.q > 0.00000001 && be.rs > 0.0051)
                             GetRsFactor += be.q;
                         break;
@@ -544,7 +544,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                 while (flowEnum.MoveNext())
                 {
                     DraraLio.Fem2DHeat.BoundaryFlowEntry entry = flowEnum.Current;
-                    if (entry.typ != (int) BoundaryType.exside && entry.typ != (int) BoundaryType.insideFree)
+                    if (entry.typ != (int) BoundaryType.outside && entry.typ != (int) BoundaryType.insideFree)
                         continue;
                     if (first)
                     {
@@ -650,7 +650,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                     if (entry.q > 0.0)
                         currentHeatFlow += Math.Abs(entry.q);
 
-                    if (entry.typ == (int) BoundaryType.exside ||
+                    if (entry.typ == (int) BoundaryType.outside ||
                         (entry.rs < L && entry.typ == (int) BoundaryType.insideFree))
                         hasTemperatureBoundary = true;
                 }

@@ -41,6 +41,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
     none = 0,
     Holz_KST = 1,
     Metall = 2,
+    Beton,
   }
 
   public enum ePsiThermModuleFrameTyp

@@ -201,7 +201,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             PsiDetailElement detail = _parentDetail;            
             // Must run before the Mesh null check; an existing mesh is reused and only a missing
             // one is generated.
-            detail.PrepareMesh();
+            detail.PrepareMesh(_currentView);
 
             if (detail.Mesh == null)
             {
