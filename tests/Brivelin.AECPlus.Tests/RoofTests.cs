@@ -1,4 +1,5 @@
 using System;
+using Brivelin.AECPlus.BatiRoof;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.Roof;
 using Brivelin.CyAEC;
@@ -8,6 +9,7 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
+using Brivelin.CyNcStruct.Lib3D;
 using Xunit;
 
 namespace Brivelin.AECPlus.Tests
@@ -147,6 +149,52 @@ namespace Brivelin.AECPlus.Tests
             Assert.Equal(5.0, placed.Origin.x, 6);
             Assert.Equal(-overhang, placed.Origin.y, 6);
             Assert.Equal((4.0 + overhang) * Math.Sqrt(2.0), rafter.Bough.Parameter[0].mVal.dVal, 6);
+        }
+
+        [Fact]
+        public void CollarTiesJoinOppositeRaftersAtTheirSupportHeight()
+        {
+            BaseRoofShape roof = RectangleRoof(10.0, 8.0, Math.PI / 4, true);
+            double top = 0.0, eavesZ = 0.0;
+            foreach (BaseRoofCrease crease in roof.FindChildren(typeof(BaseRoofCrease), true))
+            {
+                Matrix34 frame = crease.GetGlobalMatrix();
+                if (Math.Abs(frame.XAxis.y) > 1e-9)
+                    continue;
+                // the two long sections: a collar tie 2.0 up, rafters at x = 3 .. 7 facing each other
+                bool south = frame.Origin.y < 1e-9;
+                Crease data = crease.CreaseProperties.Data;
+                TiePiece tie = new TiePiece(data, eTiePieceType.eCollarBeam);
+                tie.SupportHeight = 2.0;
+                data.TiePieces.Add(tie);
+                top = tie.SupportHeight + tie.Height;
+                eavesZ = frame.Origin.z;
+                BaseRoofSurface surface = (BaseRoofSurface)crease.FindChildren(typeof(BaseRoofSurface), false)[0];
+                for (int x = 3; x <= 7; x++)
+                {
+                    Matrix34 laid = south ? Matrix34.FromTwoPoints(new Vector3(x, -1, -1), new Vector3(x, 5, 5))
+                                          : Matrix34.FromTwoPoints(new Vector3(x, 9, -1), new Vector3(x, 3, 5));
+                    BaseNcBeamProperties props = new BaseNcBeamProperties(typeof(BeamRafter), eNcBeamTypes.FreeTimber, true);
+                    surface.AddChildElement(new BeamRafter(roof.Document, laid, 6.0 * Math.Sqrt(2.0), props), false);
+                }
+            }
+            roof.ConstructSolidGeometryEx(true, false);
+
+            RoofStaticalStructure structure = new RoofStaticalStructure(roof);
+            RayXYZArray axes, trimmers;
+            Assert.True(structure.TiePiecesCreateAxisArray(out axes, out trimmers));
+            structure.TiePiecesInsertIntoRoof(axes);
+
+            // double-sided: a pair of ties at each of the five rafter pairs, each from the rafters' top
+            // on one side to the other at the tie's top face (the surface rises 1:1 from the eaves)
+            BaseObjectCollList ties = roof.FindChildren(typeof(BeamTiePiece), true);
+            Assert.Equal(10, ties.Count);
+            double reach = top - eavesZ;
+            foreach (BeamTiePiece piece in ties)
+            {
+                Assert.Equal(8.0 - 2.0 * reach, piece.Bough.Parameter[0].mVal.dVal, 6);
+                Assert.Equal(top, piece.Bough.ComputeGlobalMatrix().Origin.z, 6);
+            }
         }
 
         [Fact]

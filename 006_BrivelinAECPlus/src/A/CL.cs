@@ -32,7 +32,7 @@ namespace A
             {
                 if (rafter.Bough == null) continue;
                 Matrix34 m = rafter.Bough.Matrix;
-                double length = rafter.Bough.GetParaDouble(SL.L(199092));
+                double length = rafter.Bough.Parameter[0].mVal.dVal; // the length, read as the structure's GetRafterRays reads it
                 RafterPlacement tag = new RafterPlacement();
                 tag.Rafter = rafter;
                 tag.Node = rafter.Bough;
@@ -45,7 +45,10 @@ namespace A
         /// <summary>The rafter groups, one a plane across both sections.</summary>
         public abstract UL M();
 
-        /// <summary>The roof surfaces of both sections.</summary>
+        /// <summary>
+        /// The chimney openings (the holes tagged KL) in the roof surfaces of both sections: the
+        /// structure clips the tie pieces at them and sets trimmers around them.
+        /// </summary>
         public Poly3List P()
         {
             Poly3List outlines = new Poly3List();
@@ -56,7 +59,15 @@ namespace A
                 {
                     Poly3List surfaces = crease.GetRoofSurfaces();
                     if (surfaces == null) continue;
-                    foreach (Poly3 surface in surfaces) outlines.Add(surface);
+                    foreach (Poly3 surface in surfaces)
+                    {
+                        GarmeZo.GarmeZoSurface roofSurface = surface as GarmeZo.GarmeZoSurface;
+                        if (roofSurface == null || roofSurface.Holes == null) continue;
+                        foreach (Poly3 hole in roofSurface.Holes)
+                        {
+                            if (hole.Tag is KL) outlines.Add(hole);
+                        }
+                    }
                 }
             }
             return outlines;
