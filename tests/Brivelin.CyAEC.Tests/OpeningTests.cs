@@ -1,0 +1,47 @@
+using Brivelin.CyAEC.Elements;
+using Brivelin.CyAEC.Elements.Openings;
+using Brivelin.CyAEC.Model;
+using Brivelin.CyCore;
+using Brivelin.CyCore.Collections;
+using Brivelin.CyMath;
+using Brivelin.CyMath.Geo3D;
+using Xunit;
+
+namespace Brivelin.CyAEC.Tests
+{
+    [Collection("aec")]
+    public class OpeningTests
+    {
+        private readonly AecFixture aec;
+
+        public OpeningTests(AecFixture aec)
+        {
+            this.aec = aec;
+        }
+
+        [Fact]
+        public void AHoleInAWallIsCutOutOfItAndFilledAgainWhenRemoved()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseWall wall = Aec.InsertWall(doc, story, 0, 0, 4, 0);
+            double full = wall.Solids[0].Volume();
+            // a hole of the default size (1 m by 1 m) in the middle of the wall, added as the tools add an element to its parent
+            Transform3D place = new Transform3D();
+            place.Move(new Vector3(2, 0, 1.5));
+            BaseHole hole = new BaseHole(doc, wall, (BaseOpeningElementContour)null, place, new Vector3(0, -1, 0), null, HoleType.Wall, false);
+            wall.AddChildElement(hole, false);
+            doc.Insert(hole, story.CurrentFoil, Document.UndoMode.CreateItem);
+
+            Assert.Same(wall, hole.Parent);
+            Assert.Equal(full - hole.Width * hole.Height * wall.Thickness, wall.Solids[0].Volume(), 6);
+
+            BaseObjectCollList selection = new BaseObjectCollList();
+            selection.Add(hole);
+            doc.Remove(selection, Document.UndoMode.CreateItem);
+
+            Assert.Empty(wall.Openings);
+            Assert.Equal(full, wall.Solids[0].Volume(), 6);
+        }
+    }
+}
