@@ -941,7 +941,7 @@ namespace Brivelin.MeltaBex.Public
 		{
 			try
 			{
-				ISceneNodeReference reference = (ISceneNodeReference)CreateSceneNode("");
+				ISceneNodeReference reference = (ISceneNodeReference)CreateSceneNode(A.LN.L(239811));
 				reference.ReferencedNode = source;
 				return reference;
 			}
@@ -955,7 +955,7 @@ namespace Brivelin.MeltaBex.Public
 		{
 			try
 			{
-				return (IGroupNode)CreateSceneNode("");
+				return (IGroupNode)CreateSceneNode("GroupNode");
 			}
 			catch
 			{
@@ -967,7 +967,7 @@ namespace Brivelin.MeltaBex.Public
 		{
 			try
 			{
-				return (IGeometryNode)CreateSceneNode("");
+				return (IGeometryNode)CreateSceneNode("BallNode");
 			}
 			catch
 			{
@@ -979,7 +979,7 @@ namespace Brivelin.MeltaBex.Public
 		{
 			try
 			{
-				return (ILightNode)CreateSceneNode("");
+				return (ILightNode)CreateSceneNode("AmbientLight");
 			}
 			catch
 			{
@@ -991,7 +991,7 @@ namespace Brivelin.MeltaBex.Public
 		{
 			try
 			{
-				return (ILightNode)CreateSceneNode("");
+				return (ILightNode)CreateSceneNode("OmniLight");
 			}
 			catch
 			{
@@ -1003,7 +1003,7 @@ namespace Brivelin.MeltaBex.Public
 		{
 			try
 			{
-				return (ILightNode)CreateSceneNode("");
+				return (ILightNode)CreateSceneNode("SpotLight");
 			}
 			catch
 			{
@@ -1015,7 +1015,7 @@ namespace Brivelin.MeltaBex.Public
 		{
 			try
 			{
-				return (ILightNode)CreateSceneNode("");
+				return (ILightNode)CreateSceneNode("PointLight");
 			}
 			catch
 			{
@@ -1027,7 +1027,7 @@ namespace Brivelin.MeltaBex.Public
 		{
 			try
 			{
-				return (ICameraNode)CreateSceneNode("");
+				return (ICameraNode)CreateSceneNode("Camera");
 			}
 			catch
 			{
