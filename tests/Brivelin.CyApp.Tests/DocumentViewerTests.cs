@@ -1,0 +1,39 @@
+using System.Linq;
+using System.Reflection;
+using Brivelin.CyCore;
+using Infragistics.Win.UltraWinTree;
+using Xunit;
+
+namespace Brivelin.CyApp.Tests
+{
+    /// <summary>The document viewer (002) in the main window's left pane.</summary>
+    [Collection("app")]
+    public class DocumentViewerTests
+    {
+        private readonly AppFixture app;
+
+        public DocumentViewerTests(AppFixture app)
+        {
+            this.app = app;
+        }
+
+        private static object Field(object owner, string name)
+        {
+            return owner.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public).GetValue(owner);
+        }
+
+        [Fact]
+        public void ANewDocumentIsListedWithItsBuildingAndViews()
+        {
+            app.Click(AppFixture.Key(6048));
+            Document doc = (Document)Application.DocList[Application.DocList.Count - 1];
+            object viewer = Field(Field(app.Main, "mDrawManager"), "documentViewer");
+            var tree = (UltraTree)Field(viewer, "ultraTree1");
+            UltraTreeNode docNode = tree.Nodes.Cast<UltraTreeNode>().Single(n => n.Tag == doc);
+            Assert.Contains(docNode.Nodes.Cast<UltraTreeNode>(), n => n.Tag is Brivelin.CyAEC.Model.BBuilding);
+            UltraTreeNode views = docNode.Nodes[doc.DocumentGuid + "VIEWS"];
+            Assert.Equal(doc.Views.Cast<object>(), views.Nodes.Cast<UltraTreeNode>().Select(n => n.Tag));
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
+        }
+    }
+}
