@@ -5,6 +5,7 @@
  * doing what Linux can do of it. Calls not here fail as before (EntryPointNotFoundException).
  */
 #include <pthread.h>
+#include <stdio.h>
 #include <stdint.h>
 #include <stdlib.h>
 #include <string.h>
@@ -50,4 +51,14 @@ void *SetFocus(void *hwnd)
 {
 	(void)hwnd;
 	return NULL;
+}
+
+/* MessageBeep: the system sound becomes the terminal's bell on the program's error output (007's
+ * zoom past its limit and material tools beep). */
+int MessageBeep(unsigned int type)
+{
+	(void)type;
+	fputc('\a', stderr);
+	fflush(stderr);
+	return 1;
 }
