@@ -152,6 +152,23 @@ namespace Brivelin.AECPlus.Tests
         }
 
         [Fact]
+        public void TwoRaftersLaidOnOneLineLeaveOneRafter()
+        {
+            BaseRoofShape roof = RectangleRoof(10.0, 8.0, Math.PI / 4, true);
+            BaseRoofCrease eaves = EavesCrease(roof);
+            foreach (double start in new double[] { -1.0, 0.5 })
+            {
+                BaseNcBeamProperties props = new BaseNcBeamProperties(typeof(BeamRafter), eNcBeamTypes.FreeTimber, true);
+                Matrix34 laid = Matrix34.FromTwoPoints(new Vector3(5, start, start), new Vector3(5, 3.0, 3.0));
+                eaves.AddChildElement(new BeamRafter(roof.Document, laid, (3.0 - start) * Math.Sqrt(2.0), props), false);
+            }
+
+            roof.ConstructSolidGeometryEx(true, false);
+
+            Assert.Single(eaves.FindChildren(typeof(BeamRafter), true));
+        }
+
+        [Fact]
         public void CollarTiesJoinOppositeRaftersAtTheirSupportHeight()
         {
             BaseRoofShape roof = RectangleRoof(10.0, 8.0, Math.PI / 4, true);
