@@ -91,8 +91,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
                 BaseObjectCollList superElements = new BaseObjectCollList();
                 BaseObjectCollList boundElements = new BaseObjectCollList();
-                this.CollectSuperAndBoundElements(elements, superElements, boundElements);
-                List<PsiModuleSymbol> psiModuleSymbols = this.GetRectElements(elements, superElements, boundElements, view);
+                PsiDetailElement.SplitObjects(elements, superElements, boundElements);
+                List<PsiModuleSymbol> psiModuleSymbols = PsiDetailElement.ConvertModuleSymbols(elements, superElements, boundElements, view);
 
                 if (superElements.Count < 1)
                 {
