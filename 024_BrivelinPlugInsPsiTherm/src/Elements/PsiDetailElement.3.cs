@@ -430,7 +430,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                             // boundary is dropped. One line replaces its points. With several, the
                             // first line stays on the element and each further line becomes a
                             // clone.
-                            List<Line2> lines = this.SplitPoly2(clippedBoundElement.Polygon, sens175);
+                            List<Line2> lines = this.ClipPolygonToBorder(clippedBoundElement.Polygon, sens175);
                             if (lines != null)
                             {
                                 if (lines.Count == 0)
@@ -674,7 +674,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 Vector2 boundaryP1 = new Vector2(boundaryObj.Polygon[i]);
                 Vector2 boundaryP2 = new Vector2(boundaryObj.Polygon[nextPoint]);
 
-                Line2 line = GetMatchingLine(this, boundaryP1, boundaryP2);
+                Line2 line = FindSnapLine(this, boundaryP1, boundaryP2);
                 if (line != (Line2)null)
                 {
                     SetDuplicationElementDirection(boundaryP1, boundaryP2, boundaryObj.Polygon, line);

@@ -1,4 +1,5 @@
 using System;
+using Brivelin.CyCore.Collections;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 
@@ -73,6 +74,16 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 }
             }
             return false;
+        }
+
+        /// <summary>The U-value sections on the detail's foil (the same list the FEM input reads).</summary>
+        internal BaseObjectCollList GetUValSectionElements()
+        {
+            BaseObjectCollList areas = new BaseObjectCollList();
+            BaseObjectCollList bounds = new BaseObjectCollList();
+            BaseObjectCollList sections = new BaseObjectCollList();
+            SplitObjectsWithUValues(this.Foil.BaseObjectList, areas, bounds, sections);
+            return sections;
         }
     }
 }

@@ -491,7 +491,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                 #region UValue Section
 
                 this.UValueList.Clear();
-                Brivelin.CyCore.Collections.BaseObjectCollList uValueSections = orgelement.GetUValueViewSections();
+                Brivelin.CyCore.Collections.BaseObjectCollList uValueSections = orgelement.GetUValSectionElements();
                 // Every entry of uValueSections is cast to UValueSectionElement; the same
                 // collection is walked again for the calculation rows and the input data.
                 foreach (UValueSectionElement item in uValueSections)
