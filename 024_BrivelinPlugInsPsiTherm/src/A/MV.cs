@@ -11,9 +11,10 @@ namespace A
     /// <summary>
     /// A material zone of the detail in its mesh: the zone's properties io, its polygons ip, the
     /// polygon of the module part it was cut from iq (null for a plain zone), the element ir it
-    /// comes from, the mesh im it belongs to, its border edges it, nodes iu and elements iv, and
-    /// its element size iz. The mesh sets the zone's contours with the points of its neighbours
-    /// and its border division (Rings) before the zone is meshed.
+    /// comes from, the mesh im it belongs to, its border edges it, nodes iu and elements iv, the
+    /// distance iz below which its border nodes are joined with a neighbour's, and its element
+    /// size. The mesh sets the zone's contours with the points of its neighbours and its border
+    /// division (Rings) before the zone is meshed.
     /// </summary>
     internal class MV
     {
@@ -25,7 +26,8 @@ namespace A
         public List<MeshEdge> it = new List<MeshEdge>();
         public List<BV> iu = new List<BV>();
         public List<MeshElement> iv = new List<MeshElement>();
-        public double iz;
+        public double iz = 10.0 * Mesh2D.mc_tol_node;
+        internal double Size;
         internal List<List<Vector2>> Rings = new List<List<Vector2>>();
         private HashSet<int> cells = new HashSet<int>();
 
@@ -35,7 +37,7 @@ namespace A
             ip = polygons;
             ir = element;
             im = mesh;
-            iz = props.MaxElementSize;
+            Size = props.MaxElementSize;
         }
 
         public MV(SuperElementBaseProperties props, Poly2ExList polygons, Poly2Ex original, object element, Mesh2D mesh)
@@ -92,7 +94,7 @@ namespace A
             {
                 return;
             }
-            double size = iz > Mesh2D.mc_min_eele ? iz : Math.Max(box.max.x - box.min.x, box.max.y - box.min.y) / 10.0;
+            double size = Size > Mesh2D.mc_min_eele ? Size : Math.Max(box.max.x - box.min.x, box.max.y - box.min.y) / 10.0;
             int nx = (int)Math.Ceiling((box.max.x - box.min.x) / size - 1e-09);
             int ny = (int)Math.Ceiling((box.max.y - box.min.y) / size - 1e-09);
             for (int i = 0; i < nx; i++)
@@ -168,12 +170,12 @@ namespace A
         public int M(int axis)
         {
             BBox2 box = Box();
-            if (box == null || iz < Mesh2D.mc_min_eele)
+            if (box == null || Size < Mesh2D.mc_min_eele)
             {
                 return 0;
             }
             double extent = axis == 0 ? box.max.x - box.min.x : box.max.y - box.min.y;
-            return Math.Max(1, (int)Math.Ceiling(extent / iz - 1e-09));
+            return Math.Max(1, (int)Math.Ceiling(extent / Size - 1e-09));
         }
 
         public int apu(int indexU, int indexV)
@@ -181,37 +183,40 @@ namespace A
             return indexU * M(1) + indexV;
         }
 
-        /// <summary>The border edges and nodes of the zone's elements, found again.</summary>
+        /// <summary>
+        /// The border edges and nodes of the zone's elements, found again; edges running the other
+        /// way between the same nodes inside the zone are linked as twins.
+        /// </summary>
         public void T()
         {
             it.Clear();
             iu.Clear();
-            List<MeshEdge> edges = new List<MeshEdge>();
+            Dictionary<Tuple<BV, BV>, MeshEdge> byNodes = new Dictionary<Tuple<BV, BV>, MeshEdge>();
             foreach (MeshElement element in iv)
             {
                 foreach (MeshEdge edge in element.Edges)
                 {
-                    edges.Add(edge);
+                    byNodes[Tuple.Create(edge.Start, edge.End)] = edge;
                     if (!iu.Contains(edge.Start))
                     {
                         iu.Add(edge.Start);
                     }
                 }
             }
-            foreach (MeshEdge edge in edges)
+            foreach (MeshElement element in iv)
             {
-                bool inner = false;
-                foreach (MeshEdge other in edges)
+                foreach (MeshEdge edge in element.Edges)
                 {
-                    if (!ReferenceEquals(edge, other) && edge.IsReverseOf(other, Mesh2D.mc_tol_node))
+                    MeshEdge other;
+                    if (byNodes.TryGetValue(Tuple.Create(edge.End, edge.Start), out other))
                     {
-                        inner = true;
-                        break;
+                        edge.Twin = other;
+                        other.Twin = edge;
                     }
-                }
-                if (!inner)
-                {
-                    it.Add(edge);
+                    else
+                    {
+                        it.Add(edge);
+                    }
                 }
             }
         }
@@ -222,7 +227,7 @@ namespace A
         /// </summary>
         public void H()
         {
-            if (iz < Mesh2D.mc_min_eele)
+            if (Size < Mesh2D.mc_min_eele)
             {
                 return;
             }
@@ -239,7 +244,7 @@ namespace A
                             longest = edge;
                         }
                     }
-                    if (longest.Length > 2.0 * iz)
+                    if (longest.Length > 2.0 * Size)
                     {
                         longEdges.Add(longest);
                     }
@@ -334,7 +339,7 @@ namespace A
                     }
                     moved = Math.Max(moved, Math.Sqrt((node.M - oldX) * (node.M - oldX) + (node.P - oldY) * (node.P - oldY)));
                 }
-                if (moved < tolerance * Math.Max(iz, Mesh2D.mc_min_eele))
+                if (moved < tolerance * Math.Max(Size, Mesh2D.mc_min_eele))
                 {
                     break;
                 }

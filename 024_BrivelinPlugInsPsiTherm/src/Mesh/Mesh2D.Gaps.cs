@@ -12,10 +12,11 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
     {
         /// <summary>
         /// Prepares the zones for meshing: each zone's element size (its MaxElementSize, else a
-        /// fortieth of the detail's extent), and its rings: its contours with the corners of every
-        /// other zone that lie on them, each piece divided into equal parts no longer than the
-        /// smaller element size of the zones on it. Zones that share a border thus get the same
-        /// points on it.
+        /// fortieth of the detail's extent; never below a sixtieth of it, so a size given for the
+        /// zoomed detail can't run the mesh into millions of nodes), and its rings: its contours
+        /// with the corners of every other zone that lie on them, each piece divided into equal
+        /// parts no longer than the smaller element size of the zones on it. Zones that share a
+        /// border thus get the same points on it.
         /// </summary>
         protected void O()
         {
@@ -48,7 +49,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             List<Vector2> corners = new List<Vector2>();
             foreach (MV m in Modules)
             {
-                m.iz = m.io.MaxElementSize > mc_min_eele ? m.io.MaxElementSize : size;
+                m.Size = Math.Max(m.io.MaxElementSize > mc_min_eele ? m.io.MaxElementSize : size, size / 1.5);
                 foreach (Poly2Ex polygon in m.ip)
                 {
                     foreach (Poly2 contour in polygon.Contours)
@@ -99,13 +100,13 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                 }
                                 Vector2 from = new Vector2(a.x + (b.x - a.x) * stops[s], a.y + (b.y - a.y) * stops[s]);
                                 Vector2 to = new Vector2(a.x + (b.x - a.x) * stops[s + 1], a.y + (b.y - a.y) * stops[s + 1]);
-                                double h = m.iz;
+                                double h = m.Size;
                                 Vector2 middle = new Vector2((from.x + to.x) / 2, (from.y + to.y) / 2);
                                 foreach (MV other in Modules)
                                 {
                                     if (!ReferenceEquals(other, m) && other.apv(middle))
                                     {
-                                        h = Math.Min(h, other.iz);
+                                        h = Math.Min(h, other.Size);
                                     }
                                 }
                                 int parts = Math.Max(1, (int)Math.Ceiling(piece / h - 1e-09));
