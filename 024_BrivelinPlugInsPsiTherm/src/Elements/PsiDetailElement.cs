@@ -307,7 +307,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 				// reach OnBaseObjectNotification.
 				newElement.ParentObj.AddReferenceToSuperelement(newElement);
 				lastCreatedObject = newElement;
-				Document.InsertExclusively(newElement, ParentView.ViewMap);
+				Document.InsertExclusively(newElement, ParentView.ViewMap, Document.UndoMode.CreateItem);
 				return true;
 			}
 			catch
@@ -333,8 +333,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 				// returns false.
 				Vector2 s = new Vector2(poly2.Points[0]);
 				Vector2 x = new Vector2(poly2.Points[1]);
-				Line2 line = FindLine2Of2DPointNumbers(this, s, x);
-				Add2DPointNumberToPointNumbersOfLine2Point(s, x, poly2, line);
+				Line2 line = FindSnapLine(this, s, x);
+				SetDuplicationElementDirection(s, x, poly2, line);
 				BoundaryType bound = BoundaryType.free;
 				// Inside and outside are always mapped to their free variants. Adiabat keeps the
 				// initial value free, the same as the default case.
@@ -372,7 +372,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 				BoundaryElement element = new BoundaryElement(Document, FillPolygon, poly2, BoundaryFillProps, BoundaryProps);
 				element.ParentObj = this;
 				element.ParentObj.AddReferenceToSuperelement(element);
-				Document.InsertExclusively(element, ParentView.ViewMap);
+				Document.InsertExclusively(element, ParentView.ViewMap, Document.UndoMode.CreateItem);
 				return true;
 			}
 			catch
@@ -402,9 +402,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 				bool fillPolygon = true;
 				UValueSectionElement element = new UValueSectionElement(Document, fillPolygon, new Vector3(p1), new Vector3(p2), UProps);
 				lastCreatedObject = element;
-				BaseObjectCollList ValueSections = FindUBetweenElements();
+				BaseObjectCollList ValueSections = GetUValSectionElements();
 				element.UValProps.SetLettering2(ValueSections.Count + 1);
-				Document.InsertExclusively(element, ParentView.ViewMap);
+				Document.InsertExclusively(element, ParentView.ViewMap, Document.UndoMode.CreateItem);
 				// The calculation runs only after insertion into the document.
 				element.Calc(element.UValProps);
 				return true;
@@ -438,9 +438,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 				bool fillPolygon = true;
 				UValueSectionElement element = new UValueSectionElement(Document, fillPolygon, new Vector3(p1), new Vector3(p2), UProps);
 				lastCreatedObject = element;
-				BaseObjectCollList ValueSections = FindUBetweenElements();
+				BaseObjectCollList ValueSections = GetUValSectionElements();
 				element.UValProps.SetLettering2(ValueSections.Count + 1);
-				Document.InsertExclusively(element, ParentView.ViewMap);
+				Document.InsertExclusively(element, ParentView.ViewMap, Document.UndoMode.CreateItem);
 				bool refrahUValElements = element.Calc(element.UValProps);
 				return true;
 			}
@@ -474,7 +474,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 				bool FillPolygon = true;
 				PsiPrintBoxElement element = new PsiPrintBoxElement(Document, FillPolygon, p1, p2, p3, p4, fillPropertries);
 				lastCreatedObject = element;
-				Document.InsertExclusively(element, ParentView.ViewMap);
+				Document.InsertExclusively(element, ParentView.ViewMap, Document.UndoMode.CreateItem);
 				return true;
 			}
 			catch
@@ -644,7 +644,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 			}
 			if (Foil != null)
 			{
-				foreach (PsiModuleSymbol symbol in FindModuleSymbols(((BGroup)Foil).BaseObjectList))
+				foreach (PsiModuleSymbol symbol in CollectModuleSymbols(((BGroup)Foil).BaseObjectList))
 				{
 					if (symbol.clippedBounds != null)
 					{

@@ -203,7 +203,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 			    Vector2 v2 = new Vector2(Poly.Points[1]);
 			    // The first segment is tested alone so that a polyline lying off the contour is
 			    // rejected with a message before any point is moved.
-			    Line2 line = PsiDetailElement.TransferToContour(detailParentObj, v1, v2);
+			    Line2 line = PsiDetailElement.FindSnapLine(detailParentObj, v1, v2);
 			    if (line == null)
 			    {
 				    // The rejection applies only when a real contour exists; with a near-zero area
@@ -227,7 +227,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                         v1 = new Vector2(Poly.Points[idxPoint1]);
                         v2 = new Vector2(Poly.Points[idx]);
 
-                        line = PsiDetailElement.TransferToContour(detailParentObj, v1, v2);
+                        line = PsiDetailElement.FindSnapLine(detailParentObj, v1, v2);
 					
                         Vector2 corrV1 = line.PerpendicularPoint(v1);
                         Vector2 corrV2 = line.PerpendicularPoint(v2);
@@ -246,7 +246,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                 }
 
                 // v1, v2 and line still hold the last segment's values here.
-                PsiDetailElement.TransferToContour(v1, v2, Poly, line);
+                PsiDetailElement.SetDuplicationElementDirection(v1, v2, Poly, line);
 
                 // The element is rebuilt with the view's preference; the one built in
                 // TransferShape used true and served only the dialog.
