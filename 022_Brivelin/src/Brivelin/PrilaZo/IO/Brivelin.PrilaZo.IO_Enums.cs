@@ -19,9 +19,8 @@ namespace Brivelin.PrilaZo.IO
     Report,
     ReportTemplate,
     Text,
-    // the visualisation (material) file: AECMaterial and the material check read it by Material's paths
-    CyDaf = Material,
-    XML = Text + 2,
+    CyDaf,
+    XML,
     CyExtern,
     Texture,
     USER_DATA,
@@ -40,8 +39,8 @@ namespace Brivelin.PrilaZo.IO
     Language,
     // names of other versions the 013 files use: same-meaning values, the rest added at the end.
     DXF,
-    // names of another version 010 uses
-    LlFile = ReportTemplate,
+    // names of another version 010 uses (added at the end: the registry takes one entry a value)
+    LlFile,
     CyFComponentDefinition
   }
 
