@@ -20,6 +20,47 @@ namespace Brivelin.CyMath.Collections
         }
 
         /// <summary>
+        /// A list of the same polygons (the polygons themselves are not copied).
+        /// </summary>
+        public Poly2ExList(Poly2ExList collection)
+            : base(collection)
+        {
+        }
+
+        /// <summary>
+        /// The area of all polygons (each its outer contour less its holes).
+        /// </summary>
+        public double Area
+        {
+            get
+            {
+                double area = 0.0;
+                foreach (Poly2Ex polyEx in this)
+                    area += polyEx.Area;
+                return area;
+            }
+        }
+
+        /// <summary>
+        /// The box around all polygons; null when none has one.
+        /// </summary>
+        public BBox2 GetBBox()
+        {
+            BBox2 result = null;
+            foreach (Poly2Ex polyEx in this)
+            {
+                BBox2 box = polyEx.GetBBox();
+                if (box == null)
+                    continue;
+                if (result == null)
+                    result = new BBox2(box);
+                else
+                    result.AddBounds(box);
+            }
+            return result;
+        }
+
+        /// <summary>
         /// The convex hull of all points of all contours.
         /// </summary>
         public Poly2 ConvexHull()
