@@ -131,7 +131,7 @@ namespace Brivelin.AECPlus.Tests
         }
 
         [Fact]
-        public void ARafterOnTheEavesSectionIsFittedFromTheEavesEdgeToTheRidge()
+        public void ARafterOnTheEavesSectionIsFittedFromTheEavesEdgeToTheRidgeAndCutAtBothEnds()
         {
             // hipped, 45 degrees, 10 x 8: from the eave (y = 0) the ridge is 4 away in plan
             BaseRoofShape roof = RectangleRoof(10.0, 8.0, Math.PI / 4, true);
@@ -149,6 +149,8 @@ namespace Brivelin.AECPlus.Tests
             Assert.Equal(5.0, placed.Origin.x, 6);
             Assert.Equal(-overhang, placed.Origin.y, 6);
             Assert.Equal((4.0 + overhang) * Math.Sqrt(2.0), rafter.Bough.Parameter[0].mVal.dVal, 6);
+            // its ends are cut where it meets the eaves edge and the ridge: two saw cuts on its node
+            Assert.Equal(2, rafter.Bough.Clients.Count);
         }
 
         [Fact]
