@@ -1,0 +1,221 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+
+using Brivelin.PrilaZo;
+using Brivelin.CyCore;
+using Brivelin.CyCore.Views;
+using Brivelin.CyAEC.Elements;
+
+using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
+using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
+using Brivelin.PlugIns.PsiTherm3D.Elements3D.Text;
+using Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue;
+using Brivelin.PlugIns.PsiTherm3D.Forms;
+using Brivelin.PlugIns.PsiTherm3D.Mesh;
+
+namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
+{
+	/// <summary>
+	/// The detail's view members (what its views show, its child views, the solid manager) and
+	/// the files of its mesh, after the shape of 024's PsiDetailElement.
+	/// </summary>
+	public partial class PsiDetail3DElement
+	{
+		/// <summary>The detail's definitions (super elements, boundaries) are closed.</summary>
+		[NonSerialized]
+		private bool definitionsFinished;
+		/// <summary>The detail holds the results of a calculation.</summary>
+		[NonSerialized]
+		private bool psiTherm3DCalced;
+
+		#region View
+		/// <summary>
+		/// Shows or hides the detail and its child types in the view as the detail's settings say.
+		/// </summary>
+		public static void UpdateDrawing(IView psiView, PsiDetail3DProperties p)
+		{
+			try
+			{
+				if (psiView == null)
+				{
+					psiView = Brivelin.CyCore.Application.ActiveView;
+				}
+				SetTypeVisibilities(psiView.ViewMap.ViewMan.ViewVisibilities, p);
+				// The objects are removed and inserted again after the visibility changes, so that
+				// the view rebuilds its display lists.
+				psiView.ViewMap.ViewMan.AdjustVisibility();
+				psiView.ViewMap.ViewMan.RemoveAllObjects(false);
+				psiView.ViewMap.ViewMan.InsertAllObjects();
+			}
+			catch (Exception ex)
+			{
+				Logging.Log(null, ex.StackTrace, LoggingType.Error);
+			}
+		}
+
+		private static void SetTypeVisibilities(Visibility visi, PsiDetail3DProperties p)
+		{
+			SetTypeVisibility(visi, p.DrawDetailBox, typeof(PsiDetail3DElement));
+			SetTypeVisibility(visi, p.DrawSuperElements, typeof(SuperSlabElement));
+			SetTypeVisibility(visi, p.DrawSuperElements, typeof(SuperBarElement));
+			SetTypeVisibility(visi, p.DrawSuperElements, typeof(GuideRoofElement));
+			SetTypeVisibility(visi, p.DrawBoundary, typeof(BoundaryAreaElement));
+			SetTypeVisibility(visi, p.DrawBoundary, typeof(BoundarySlabElement));
+			SetTypeVisibility(visi, p.DrawUValueAreaElements, typeof(UValueAreaElement));
+			SetTypeVisibility(visi, p.DrawFEMElements, typeof(PsiNetElement));
+			SetTypeVisibility(visi, p.DrawFillColor, typeof(PsiColorElement));
+			SetTypeVisibility(visi, p.DrawIsotherms, typeof(PsiIsoElement));
+			SetTypeVisibility(visi, p.DrawLabels, typeof(TemperatureLabel));
+			SetTypeVisibility(visi, p.DrawPrintBox, typeof(PsiPrintBoxElement));
+			SetTypeVisibility(visi, p.DrawCollisionSolids, typeof(PsiCollisionElement));
+		}
+
+		private static void SetTypeVisibility(Visibility visibility, bool visible, Type type)
+		{
+			if (visible)
+			{
+				visibility.SetBaseObjectTypeVisible(type);
+				return;
+			}
+			visibility.SetBaseObjectTypeInvisible(type);
+		}
+
+		/// <summary>
+		/// A new view manager of the detail (a section or perspective) shows what the detail's
+		/// settings say.
+		/// </summary>
+		public void ViewManChanged(ViewMan viewMan, bool firstcreate = false)
+		{
+			if (viewMan == null)
+				return;
+			SetTypeVisibilities(viewMan.ViewVisibilities, this.DetailProps);
+			if (!firstcreate)
+				viewMan.AdjustVisibility();
+		}
+
+		/// <summary>The 2D views of the document whose plot belongs to this detail.</summary>
+		public List<BView2D> GetChildViews()
+		{
+			List<BView2D> views = new List<BView2D>();
+			foreach (object obj in this.Document.DocumentGroup.BaseObjectList)
+			{
+				BView2D view2D = obj as BView2D;
+				if (view2D == null)
+					continue;
+				Plot2DElement plot = Plot2DElement.GetPlotData2DFromFoil(view2D);
+				if (plot != null && GetParentFromPlotElement(plot) == this)
+					views.Add(view2D);
+			}
+			return views;
+		}
+
+		/// <summary>The detail's visualization is made again in each view (with its geometry on request).</summary>
+		public void UpdateVisualization(bool withSolidGeometry)
+		{
+			if (withSolidGeometry)
+				this.ConstructSolidGeometry();
+			this.DisposeVisualizationObject(false);
+			UpdateInSolidManager();
+		}
+
+		/// <summary>Removes the detail from the view managers and inserts it again.</summary>
+		public void UpdateInSolidManager()
+		{
+			this.Document.ViewManRemove(this, false);
+			this.Document.ViewManInsert(this, false);
+		}
+
+		/// <summary>A changed detail: its geometry made again on request, the views updated.</summary>
+		public void SetModified(bool withSolidGeometry)
+		{
+			UpdateVisualization(withSolidGeometry);
+		}
+
+		public void DefinitionsFinished(bool finished)
+		{
+			definitionsFinished = finished;
+		}
+
+		public void PsiTherm3DCalced(bool calced)
+		{
+			psiTherm3DCalced = calced;
+		}
+		#endregion
+
+		#region Macro elements
+		/// <summary>The macro elements of the detail's super elements that are no holes.</summary>
+		public List<MacroBaseEle> GetMacroElements()
+		{
+			return GetMacroElements(false);
+		}
+
+		/// <summary>The macro elements of the detail's hole super elements.</summary>
+		public List<MacroBaseEle> GetMacroHoleElements()
+		{
+			return GetMacroElements(true);
+		}
+
+		private List<MacroBaseEle> GetMacroElements(bool holes)
+		{
+			List<MacroBaseEle> list = new List<MacroBaseEle>();
+			foreach (ISuperElement3D superElement in GetISuperElement3DCollection())
+			{
+				if (superElement.SuperProps == null || superElement.SuperProps.IsHole != holes || superElement.MeshMacroEleList == null)
+					continue;
+				foreach (MacroBaseEle ele in superElement.MeshMacroEleList)
+					list.Add(ele);
+			}
+			return list;
+		}
+
+		/// <summary>The boundary areas and boundary slabs of the detail.</summary>
+		public List<AECElement> GetMacroBoundingElements()
+		{
+			List<AECElement> list = new List<AECElement>();
+			foreach (AECElement child in this.Children)
+			{
+				if (child is BoundaryAreaElement || child is BoundarySlabElement)
+					list.Add(child);
+			}
+			return list;
+		}
+		#endregion
+
+		#region Files
+		/// <summary>
+		/// The base name of the mesh files: beside the document (in the temp folder for a
+		/// document not saved yet), the generator's part the mesh files replace at its end.
+		/// </summary>
+		public string GetMeshFileName(bool parabolic)
+		{
+			return GetFileBase(true) + MESH3DC.ResString[8724];
+		}
+
+		/// <summary>
+		/// The result file of the detail: in the working folder (true) or beside the document
+		/// (false).
+		/// </summary>
+		public string psi60OutPath(bool working)
+		{
+			return GetFileBase(working) + A.CLL.L(0x2214);
+		}
+
+		private string GetFileBase(bool working)
+		{
+			string docFile = this.Document.DocumentFileName;
+			string name = string.IsNullOrEmpty(docFile) ? this.ObjectGuid.ToString() : Path.GetFileNameWithoutExtension(docFile);
+			string folder = working || string.IsNullOrEmpty(docFile) ? Path.GetTempPath() : Path.GetDirectoryName(docFile);
+			return Path.Combine(folder, name + "_" + this.ObjectGuid.ToString("N"));
+		}
+
+		/// <summary>Writes the mesh of the detail to its files; false without a mesh.</summary>
+		public bool MashFileOut(bool parabolic)
+		{
+			if (mesh3D == null || dataMacroMesh == null)
+				return false;
+			return mesh3D.WriteMeshToFiles(dataMacroMesh, parabolic);
+		}
+		#endregion
+	}
+}
