@@ -28,6 +28,7 @@ using Brivelin.PlugIns.PsiTherm3D.Views;
 using Brivelin.PrilaZo.Win32;
 using Application = Brivelin.CyCore.Application;
 using DortaRo.Elements.MoveAndCopy;
+using DortaRo.Common.Tools;
 
 
 namespace Brivelin.PlugIns.PsiTherm3D

@@ -31,7 +31,8 @@ namespace Brivelin.PlugIns.PsiTherm3D
         private const int LR = 0;
 
         private IPlugInHost _plugInHost;
-        private string _sernum;
+        /// <summary>The host's serial number of the plug-in, kept for ProductSerialNumber.</summary>
+        private string _sernum { get { return productSerialNumber; } set { productSerialNumber = value; } }
         /// <summary>The tool group was activated for the current document.</summary>
         private bool bw;
         /// <summary>Demo time.</summary>

@@ -50,7 +50,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				// if the Printing Window is open wie restore our current category
 				Application.DocManager.ActiveViewChanged += new ViewEventHandler(this.ActivatedView);
 
-				Application.DocManager.ActiveDocumentChanged += new DocumentEventHandler(this.CallActiveDocumentChanged);
+				Application.DocManager.ActiveDocumentChanged += new DocumentEventHandler(this.Document_New);
 
 				// the plug-in's document-closed handler (an IPlugIn member of another version)
 				Application.DocManager.DocumentClosed += new DocumentEventHandler(this.ClosedDocument);
@@ -59,7 +59,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				Application.DocManager.ViewCreated += new ViewEventHandler(this.ViewIndexChanged);
 
 				// find out if a transform-tool will clicked
-				Document.CallTransformTool += new TransformEventHandler(this.RestoreCurrentCategorieImageList);
+				Document.CallTransformTool += new TransformEventHandler(this.TransformElements);
 
 				// open contextmenu events
 				Document.CompleteContextMenu += new CompleteContextMenuEventHandler(this.RestoreCurrentCategorieImageList);
@@ -77,7 +77,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				// create a PropertyDialog
 				BaseProperties.AddingDialogPages += new CyGUI.Base.AddDialogPagesEventHandler(this.OnAddDialogPages);
 
-				AECPlus.AECEvents.OnLineStyleChange += new AECPlus.AECEvents.OnLineStyleChangeEventHandler(this.OnLineStyleChange);
+				AECPlus.AECEvents.OnLineStyleChange += new AECPlus.AECEvents.OnLineStyleChangeEventHandler(this.LimitedQuantity_RenderingObject);
 				#endregion
 
 
@@ -389,29 +389,29 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				// not added to the list.
 				DetailToolsList.Add(separator);
 
-				ToolsData detailTool = CreateToolsData(A.CLL.L(4820), A.CLL.L(4897), DetailTool1ImageIndex, new ToolClickEventHandler(this.DetailTool1Click));
+				ToolsData detailTool = CreateToolsData(A.CLL.L(4820), A.CLL.L(4897), DetailTool1ImageIndex, new ToolClickEventHandler(this.GenerateFemNet_OnToolClicked));
 				detailTool.AttachToBaseObjectType(typeof(Elements3D.PsiDetail3DElement), 0);
 				CategorieData.CategoryTools.Add(detailTool);
 				DetailToolsList.Add(detailTool);
 
-				detailTool = CreateToolsData(A.CLL.L(4932), A.CLL.L(5009), DetailTool2ImageIndex, new ToolClickEventHandler(this.DetailTool2Click));
+				detailTool = CreateToolsData(A.CLL.L(4932), A.CLL.L(5009), DetailTool2ImageIndex, new ToolClickEventHandler(this.OnCalculateHeatFlow));
 				detailTool.AttachToBaseObjectType(typeof(Elements3D.PsiDetail3DElement), 0);
 				CategorieData.CategoryTools.Add(detailTool);
 				DetailToolsList.Add(detailTool);
 
-				detailTool = CreateToolsData(A.CLL.L(5048), A.CLL.L(5125), DetailTool3ImageIndex, new ToolClickEventHandler(this.DetailTool3Click));
+				detailTool = CreateToolsData(A.CLL.L(5048), A.CLL.L(5125), DetailTool3ImageIndex, new ToolClickEventHandler(this.CallChiTool_OnToolClicked));
 				detailTool.AttachToBaseObjectType(typeof(Elements3D.PsiDetail3DElement), 0);
 				CategorieData.CategoryTools.Add(detailTool);
 				DetailToolsList.Add(detailTool);
 
 				// This tool has no AttachToBaseObjectType and is not put into DetailToolsList.
-				CategorieData.CategoryTools.Add(CreateToolsData(A.CLL.L(5180), A.CLL.L(5257), DetailTool4ImageIndex, new ToolClickEventHandler(this.DetailTool4Click)));
+				CategorieData.CategoryTools.Add(CreateToolsData(A.CLL.L(5180), A.CLL.L(5257), DetailTool4ImageIndex, new ToolClickEventHandler(this.CallSectionViewTool_OnToolClicked)));
 
 				ToolsData extraTools = CreateToolsGroup(A.CLL.L(5314), A.CLL.L(5391), ExtraToolsImageIndex);
 				CategorieData.CategoryTools.Add(extraTools);
 				// This tool reuses the group's name key, so the tool and its group show the same
 				// text.
-				extraTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(5432), A.CLL.L(5391), ExtraToolImageIndex, new ToolClickEventHandler(this.ExtraToolClick)));
+				extraTools.SubOrHowTools.Add(CreateToolsData(A.CLL.L(5432), A.CLL.L(5391), ExtraToolImageIndex, new ToolClickEventHandler(this.CallSectionHidrophDiffusionTool_OnToolClicked)));
 
 				// print tools
 				separator = CreateToolsSeparator(A.CLL.L(5509));

@@ -423,7 +423,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
                 {
                     viewMap.ShowAll();
                 }
-                PsiTherm3D.Action(viewMap.View);
+                PsiTherm3D.P(viewMap.View);
                 return true;
             }
             catch (Exception ex1)

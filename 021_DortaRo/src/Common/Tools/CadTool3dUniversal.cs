@@ -103,6 +103,28 @@ namespace DortaRo.Common.Tools
     }
 
     /// <summary>
+    /// Raised when the tool builds its snap buffers (after each element it inserts), so a
+    /// plug-in can add its guides to the foil first: the tool's undo text, the view, its 3D map
+    /// and the foil.
+    /// </summary>
+    public delegate void OnAddGuidesEventHandler(string properties, IView activeView, ViewMap3D oldViewMap, BFoil newSectionViewFoil);
+
+    public event OnAddGuidesEventHandler OnAddGuides;
+
+    protected void FireOnAddGuides(string properties, IView activeView, ViewMap3D viewMap, BFoil foil)
+    {
+      if (this.OnAddGuides != null)
+        this.OnAddGuides(properties, activeView, viewMap, foil);
+    }
+
+    public override void CreateElementEdgeBuffer()
+    {
+      ViewMap3D viewMap = this.CurrentViewMap as ViewMap3D;
+      this.FireOnAddGuides(this.undoText, viewMap == null ? Application.ActiveView : viewMap.View, viewMap, this.foil);
+      base.CreateElementEdgeBuffer();
+    }
+
+    /// <summary>
     /// Rebuilds the snap buffers of element edges and guide rays, so a newly inserted element
     /// snaps too.
     /// </summary>

@@ -1,0 +1,191 @@
+using System;
+using System.Collections.Generic;
+using System.Reflection;
+
+using Brivelin.CyCore;
+using Brivelin.CyCore.Guides;
+using Brivelin.CyMath;
+using Brivelin.CyMath.Geo3D;
+using Brivelin.PrilaZo;
+using Brivelin.CyNcStruct.Lib3D;
+
+using Brivelin.PlugIns.PsiTherm3D.Elements3D;
+using Brivelin.PlugIns.PsiTherm3D.Mesh;
+
+namespace Brivelin.PlugIns.PsiTherm3D
+{
+    /// <summary>
+    /// The plug-in's members its tools and forms call: the panel refresh after a tool inserted
+    /// something (as 024's T()), the guides of the detail for the 3D tools, the licence level
+    /// and the plug-in's texts.
+    /// </summary>
+    public partial class PsiTherm3D
+    {
+        /// <summary>Squared length below which a cut line of the section tool counts as none.</summary>
+        internal const double EPSILONX100 = MeshGenerator3D.MESH3D_EPS * 100;
+
+        private static string productSerialNumber;
+
+        /// <summary>The serial number the host keeps for the plug-in ("DEMO" without one).</summary>
+        internal static string ProductSerialNumber
+        {
+            get { return productSerialNumber; }
+        }
+
+        /// <summary>1 when the licence check passes outside the demo, else 0.</summary>
+        internal static long LicenseLevel
+        {
+            get { return !Application.Version.IsDemo && L(false) ? 1L : 0L; }
+        }
+
+        internal static int LicenceState
+        {
+            get { return (int)LicenseLevel; }
+        }
+
+        #region Texts
+        private string h
+        {
+            get { return GetType().Assembly.GetName().Version.ToString(); }
+        }
+
+        private string c
+        {
+            get
+            {
+                AssemblyCompanyAttribute attr = Attribute.GetCustomAttribute(GetType().Assembly, typeof(AssemblyCompanyAttribute)) as AssemblyCompanyAttribute;
+                return attr == null ? string.Empty : attr.Company;
+            }
+        }
+
+        private string d
+        {
+            get
+            {
+                AssemblyDescriptionAttribute attr = Attribute.GetCustomAttribute(GetType().Assembly, typeof(AssemblyDescriptionAttribute)) as AssemblyDescriptionAttribute;
+                return attr == null ? string.Empty : attr.Description;
+            }
+        }
+
+        private string k
+        {
+            get
+            {
+                AssemblyProductAttribute attr = Attribute.GetCustomAttribute(GetType().Assembly, typeof(AssemblyProductAttribute)) as AssemblyProductAttribute;
+                return attr == null ? GetType().Assembly.GetName().Name : attr.Product;
+            }
+        }
+        #endregion
+
+        #region Panel
+        /// <summary>
+        /// The main panel takes the detail of its view again and is shown in the toolbox (the
+        /// buttons follow the detail's settings).
+        /// </summary>
+        internal static void SetPluginContext()
+        {
+            try
+            {
+                if (bu == null || bu.TheViewRef == null)
+                    return;
+                PsiDetail3DElement detail = PsiDetail3DElement.Find(bu.TheViewRef.ViewMap.ViewFoil as BFoil);
+                if (detail == null)
+                    detail = GetActivePsiDetail3DElement();
+                if (detail == null)
+                    return;
+                bu.SetPsiDetailPropertiesReference(detail.DetailProps, bu.TheViewRef);
+                Application.MDIParent.ActivateToolboxItem(bu);
+            }
+            catch (Exception ex)
+            {
+                Logging.Log(null, ex.StackTrace, LoggingType.Error);
+            }
+        }
+
+        /// <summary>After a tool inserted an element: the panel shows the detail's lists again.</summary>
+        internal static void UpdateList3D()
+        {
+            SetPluginContext();
+        }
+
+        internal static void Update()
+        {
+            SetPluginContext();
+        }
+
+        internal static void SetWorkingLayer()
+        {
+            SetPluginContext();
+        }
+
+        /// <summary>The active detail is shown again in its views (a new legend or plot element).</summary>
+        internal static void InvalidatePostprocessing()
+        {
+            PsiDetail3DElement detail = GetActivePsiDetail3DElement();
+            if (detail != null)
+                detail.UpdateInSolidManager();
+        }
+
+        /// <summary>Selects the element inserted last on the active foil.</summary>
+        internal static void SelectLastInserted()
+        {
+            Document doc = Application.ActiveDocument;
+            BFoil foil = Application.ActiveFoil;
+            if (doc == null || foil == null || foil.BaseObjectList.Count < 1)
+                return;
+            doc.SelectObject(foil.BaseObjectList[foil.BaseObjectList.Count - 1] as BaseObject, true);
+        }
+
+        /// <summary>A new view of the detail shows what the detail's settings say.</summary>
+        internal static void ActualizeDetailView(IView view, ViewMapGeo viewMap, PsiDetail3DElement detail)
+        {
+            if (view == null || detail == null)
+                return;
+            PsiDetail3DElement.UpdateDrawing(view, detail.DetailProps);
+        }
+        #endregion
+
+        #region Guides
+        /// <summary>
+        /// A 3D tool builds its snap buffers: the detail's grid and axis lines and the roof
+        /// guides' lines go into its foil as guides (each once).
+        /// </summary>
+        private void OnToolAddGuides(string properties, IView activeView, ViewMap3D viewMap, BFoil foil)
+        {
+            if (activeView == null || foil == null)
+                return;
+            List<RayXYZ> lines = new List<RayXYZ>();
+            OnNcStructStructureCreated(activeView.Document, lines);
+            foreach (RayXYZ line in lines)
+            {
+                Vector3 p2 = line.Org + line.Dir;
+                if (!HasGuide(foil, line.Org, p2))
+                    activeView.Document.Insert(new BGuide3D(activeView.Document, viewMap, line.Org, p2, false, null), foil, properties);
+            }
+        }
+
+        private void OnAddBarGuides(string properties, IView activeView, ViewMap3D viewMap, BFoil foil)
+        {
+            OnToolAddGuides(properties, activeView, viewMap, foil);
+        }
+
+        private static bool HasGuide(BFoil foil, Vector3 p1, Vector3 p2)
+        {
+            foreach (BaseObject obj in foil.BaseObjectList)
+            {
+                BGuide3D guide = obj as BGuide3D;
+                if (guide != null && guide.P1.GetDistanceTo(p1) < 0.0001 && guide.P2.GetDistanceTo(p2) < 0.0001)
+                    return true;
+            }
+            return false;
+        }
+        #endregion
+
+        /// <summary>The tools' pictures go back to the category after a context menu.</summary>
+        private void RestoreCurrentCategorieImageList(object sender, CompleteContextMenuEventArgs e)
+        {
+            if (CategorieData != null)
+                CategorieData.CategoryAndToolsImageList = CategorieImageList;
+        }
+    }
+}
