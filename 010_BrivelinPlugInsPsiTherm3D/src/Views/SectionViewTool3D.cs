@@ -423,6 +423,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
                 {
                     viewMap.ShowAll();
                 }
+                // The new section foil is handed to the plug-in (the hydroph setup builds its
+                // detail there).
+                FireOnAddGuides(undoText, activeView, activeView.ViewMap as ViewMap3D, viewMap.ViewFoil as BFoil);
                 PsiTherm3D.P(viewMap.View);
                 return true;
             }
