@@ -545,18 +545,18 @@ namespace Brivelin.PlugIns.PsiTherm3D
                         return;
                     }
                 }
-                DlgChiValues dlg = new DlgChiValues(psiDet);
+                ChiValueForm dlg = new ChiValueForm(psiDet);
                 if (dlg.ShowDialog() == DialogResult.OK)
                 {
                     PsiDetail3DProperties cProp = psiDet.DetailProps;
-                    UValueRowDataList uValueList = dlg.valueList;
+                    HLL uValueList = dlg.L;
                     if (uValueList != null)
                     {
                         // The stored U-value list is rebuilt from the dialog, keeping only rows
                         // that are not frozen. Each kept row is copied, so later edits in the
                         // dialog do not reach the properties.
                         cProp.ChiUValueList.Clear();
-                        foreach(UValueRowData row in uValueList.List)
+                        foreach(UValueRowData row in uValueList.UValues)
                         {
                             if (!row.IsFrozen)
                             {
@@ -564,9 +564,8 @@ namespace Brivelin.PlugIns.PsiTherm3D
                                 cProp.ChiUValueList.Add(uVR);
                             }
                         }
-                        // The psi list takes values from every row, frozen ones included, unlike
-                        // the U-value list above.
-                        cProp.ChiPsiValueList.CopyValuesFrom(uValueList.List);
+                        // The psi list takes the wizard's psi rows.
+                        cProp.ChiPsiValueList.CopyValuesFrom(uValueList.PsiValues);
                         // The psi value is derived from the chi values just stored, so it must run
                         // after both lists are updated and before the protocol is shown.
                         bool ret = psiDet.CalculatePsiValueFromChi();

@@ -70,7 +70,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
                 // Re-entrancy guard: setting label text can raise events that call back here, so a
                 // nested call returns at once.
                 if (m_boolUpdating) return;
-                ChiDlg chi = ChiDlg.GetChiDlg(this);
+                HLL chi = HLL.GetHLLFromControl(this);
 
                 if (chi == null)
                 {
@@ -86,7 +86,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
                     // A missing result, or a temperature difference at or below 0.00001, would
                     // make the division below meaningless or infinite, so every value label shows
                     // the not-available text instead.
-                    if (chi.m_myChiPsiLTable.ResultsPsiCalc == null || chi.m_myChiPsiLTable.ResultsPsiCalc.MaxDeltaTemperature <= 0.00001)
+                    if (chi.Detail.ResultsPsiCalc == null || chi.Detail.ResultsPsiCalc.MaxDeltaTemperature <= 0.00001)
                     {
                         string txtPsiHeatNumber = Brivelin.PlugIns.PsiTherm3D.Language.Messages.Message_PsiCalc_CalcNotAvailable;
                         lb_MeshedPsiHInsideWm2K.Text = txtPsiHeatNumber;
@@ -100,13 +100,13 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
                     }
                     else
                     {
-                        PsiDetail3DProperties detailProps = chi.m_myChiPsiLTable.DetailProps;
-                        double meshedPsiHInside = chi.m_myChiPsiLTable.ResultsPsiCalc.TotalHeatFlowFromInside;
-                        double maxDeltaT = chi.m_myChiPsiLTable.ResultsPsiCalc.MaxDeltaTemperature;
+                        PsiDetail3DProperties detailProps = chi.Detail.DetailProps;
+                        double meshedPsiHInside = chi.Detail.ResultsPsiCalc.TotalHeatFlowFromInside;
+                        double maxDeltaT = chi.Detail.ResultsPsiCalc.MaxDeltaTemperature;
                         // Heat flow per kelvin, for example 12 W / 20 K = 0.6 W/K.
                         double meshedPsiH = meshedPsiHInside / maxDeltaT;
-                        double sumL = chi.m_myChiPsiLTable.Sum;
-                        double sumH = chi.m_myChiPsiLTable.Sum;
+                        double sumL = chi.PsiValues.Sum;
+                        double sumH = chi.PsiValues.Sum;
                         // Point value: the per-kelvin total minus both sums, for example 0.6 - 0.2
                         // - 0.2 = 0.2 W/K.
                         double psi = meshedPsiH - sumL - sumH;

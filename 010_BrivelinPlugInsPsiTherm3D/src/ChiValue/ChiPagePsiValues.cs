@@ -137,7 +137,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
 			this.components = new System.ComponentModel.Container();
 			Infragistics.Win.Appearance appearance1 = new Infragistics.Win.Appearance();
 			this.uiGroup_PsiValues = new Infragistics.Win.Misc.UltraGroupBox();
-			this.chiPsiValueTableCtrl1 = new PsiTherm3D.ChiValue.ChiPsiValueTableCrtl();
+			this.chiPsiValueTableCtrl1 = new ChiPsiValueTableCrtl();
 			this.uiLinksum_Psi_Caption = new Infragistics.Win.Misc.UltraLabel();
 			((System.ComponentModel.ISupportInitialize)(this.uiGroup_PsiValues)).BeginInit();
 			this.uiGroup_PsiValues.SuspendLayout();

@@ -132,7 +132,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
 			this.components = new System.ComponentModel.Container();
 			Infragistics.Win.Appearance appearance2 = new Infragistics.Win.Appearance();
 			this.uiGroup_UValues = new Infragistics.Win.Misc.UltraGroupBox();
-			this.chiUValueTableCtrl1 = new PsiTherm3D.ChiValue.ChiUValueTableCrtl();
+			this.chiUValueTableCtrl1 = new ChiUValueTableCrtl();
 			this.uiLinksum_U_Caption = new Infragistics.Win.Misc.UltraLabel();
 			((System.ComponentModel.ISupportInitialize)(this.uiGroup_UValues)).BeginInit();
 			this.uiGroup_UValues.SuspendLayout();

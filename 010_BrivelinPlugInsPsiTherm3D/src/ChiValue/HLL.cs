@@ -18,6 +18,17 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
         public HLL(PsiDetail3DElement detail)
         {
             this.detail = detail;
+            // The wizard starts from the rows stored with the detail.
+            if (detail != null && detail.DetailProps != null)
+            {
+                uValues.CopyValuesFrom(detail.DetailProps.ChiUValueList);
+                psiValues.CopyValuesFrom(detail.DetailProps.ChiPsiValueList);
+            }
+        }
+
+        public PsiDetail3DElement Detail
+        {
+            get { return detail; }
         }
 
         public UValueList UValues

@@ -382,15 +382,15 @@ namespace Brivelin.PlugIns.PsiTherm3D.Printout {
                 // U-Values
                 // ******************
 
-                ChiValueList chiList = new ChiValueList(detail);
+                ChiValue.HLL chiList = new ChiValue.HLL(detail);
 
                 // clear list, no sort
                 uValueList.Clear();
 
-                foreach(ChiValue.UValueRowData rowData in chiList.UValueRows) {
+                foreach(ChiValue.UValueRowData rowData in chiList.UValues) {
                     // Number is the 1-based position of the row, e.g. the third row gets 3. The
                     // rows keep the order of ChiValueList.
-                    rowData.Number = chiList.UValueRows.IndexOf(rowData) + 1;
+                    rowData.Number = chiList.UValues.IndexOf(rowData) + 1;
                     uValueList.Add(rowData);
                 }
 
@@ -402,8 +402,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Printout {
                 psiValueList.Clear();
 
                 // Numbering works the same as for the U-value rows: 1-based, in source order.
-                foreach(ChiValue.PsiValueRowData rowData in chiList.PsiValueRows) {
-                    rowData.Number = chiList.PsiValueRows.IndexOf(rowData) + 1;
+                foreach(ChiValue.PsiValueRowData rowData in chiList.PsiValues) {
+                    rowData.Number = chiList.PsiValues.IndexOf(rowData) + 1;
                     psiValueList.Add(rowData);
                 }
 

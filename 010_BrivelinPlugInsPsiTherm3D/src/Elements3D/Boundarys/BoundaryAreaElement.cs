@@ -1,4 +1,5 @@
 using System;
+using A;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Runtime.Serialization;
@@ -512,7 +513,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 				try
 				{
 					ISceneNode node = base.GetVisualizationObject();
-					BZDll.CyListen((BConstructionalElement)this, (ISceneNode)this.visualizationObject);
+					PLL.L((BConstructionalElement)this, (ISceneNode)this.visualizationObject);
 					return this.visualizationObject;
 				}
 				catch
@@ -521,7 +522,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 			}
 			ISceneNode newNode = base.GetVisualizationObject();
 			// A still valid cached node is reused instead of being recoloured.
-			if (BZDll.CyIsValidNode((BConstructionalElement)this, this.visualizationObject))
+			if (PLL.acq((BConstructionalElement)this, this.visualizationObject))
 			{
 				return this.visualizationObject;
 			}
@@ -538,7 +539,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 					material.BaseTexture = null;
 
 					// The visible node is tinted with the boundary colour and a black outline.
-					BZDll.CyListen(this, this.visualizationObject, props.BoundColor, Color.Black, 1f, 0d);
+					PLL.L(this, this.visualizationObject, props.BoundColor, Color.Black, 1f, 0d);
 				}
 			}
 			return this.visualizationObject;

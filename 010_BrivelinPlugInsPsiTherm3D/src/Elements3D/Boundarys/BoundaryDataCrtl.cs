@@ -189,7 +189,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 					if (!bFromDialog)
 					{
 						this.bFilling = true;
-						((ControlBase)this.Local_UltraLabel4).Appearance.BackColor = this.boundData.color;
+						this.Local_UltraLabel4.Appearance.BackColor = this.boundData.color;
 						this.Name2TextBox.Text = this.boundData.name2;
 						this.InnerTempBox.Value = this.boundData.psiTemp;
 						this.InnerMassTransferBox.Value = this.boundData.psiRs;
@@ -238,7 +238,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 					}
 					else
 					{
-						this.boundData.color = ((ControlBase)this.Local_UltraLabel4).Appearance.BackColor;
+						this.boundData.color = this.Local_UltraLabel4.Appearance.BackColor;
 						this.boundData.name2 = this.Name2TextBox.Text;
 						this.boundData.psiTemp = this.InnerTempBox.Value;
 						this.boundData.psiRs = this.InnerMassTransferBox.Value;
@@ -290,12 +290,12 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 				// Opens the dialog on the current colour; on cancel the label and boundData stay
 				// unchanged. On OK the label is the colour store, so it is updated first and then
 				// written back through BOUND_UpdateDialogData(true).
-				this.Local_ColorDialog.Color = ((ControlBase)this.Local_UltraLabel4).Appearance.BackColor;
+				this.Local_ColorDialog.Color = this.Local_UltraLabel4.Appearance.BackColor;
 				if (this.Local_ColorDialog.ShowDialog(this) != DialogResult.OK)
 				{
 					return;
 				}
-				((ControlBase)this.Local_UltraLabel4).Appearance.BackColor = this.Local_ColorDialog.Color;
+				this.Local_UltraLabel4.Appearance.BackColor = this.Local_ColorDialog.Color;
 				UpdateDialogDataResult presult = this.BOUND_UpdateDialogData(true);
 			}
 			catch (Exception ex)

@@ -1,4 +1,5 @@
 using System;
+using A;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Runtime.Serialization;
@@ -588,7 +589,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
                 try
                 {
                     ISceneNode baseNode = base.GetVisualizationObject();
-                    StaticFunctionsElement2D.SnapSize(this, visualizationObject);
+                    PLL.L(this, visualizationObject);
                     return visualizationObject;
                 }
                 catch { }
@@ -596,7 +597,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
             base.GetVisualizationObject();
             // When the element's own properties drive the display, the boundary color is not
             // applied.
-            if ((StaticFunctionsElement2D.UseElementProperties(this, visualizationObject)))
+            if ((PLL.acq(this, visualizationObject)))
             {
                 // Eigenschaftsbehandlung
                 return visualizationObject;
@@ -615,7 +616,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
                     faceMaterial.DiffuseIntensity = 0.9;
                     faceMaterial.SpecularIntensity = 0;
                     faceMaterial.BaseTexture = null;
-                    StaticFunctionsElement2D.UseElementMaterials(this, visualizationObject, boundProps.BoundColor, 0.75);
+                    PLL.L(this, visualizationObject, boundProps.BoundColor, 0.75);
                 }
             }
             return visualizationObject;

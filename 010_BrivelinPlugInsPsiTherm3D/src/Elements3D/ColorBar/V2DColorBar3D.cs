@@ -165,7 +165,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
 				try
 				{
 					PlotManager plotMan = new PlotManager (graphics, viewMap);
-					plotMan.OnWcToDC +=new MeFemThermEvents.OnPlotWtoDcEventHandler(OnPlotWtoDC);
+					plotMan.OnWcToDC +=new DraraLio.MeFemThermEvents.OnPlotWtoDcEventHandler(OnPlotWtoDC);
 
 					Pen pen = new Pen (Application.Settings.Selection.SelectionColor, 1);
 				}
@@ -295,7 +295,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
 			pm.TransparenceFactor = 255;
 			// The handler routes the plot manager's world-to-device conversion through the view
 			// map passed in as the sender.
-			pm.OnWcToDC +=new MeFemThermEvents.OnPlotWtoDcEventHandler(OnPlotWtoDC);
+			pm.OnWcToDC +=new DraraLio.MeFemThermEvents.OnPlotWtoDcEventHandler(OnPlotWtoDC);
 
 			// The step width is clamped to at least 0.001 so the division below cannot be by zero
 			// or a negative step.

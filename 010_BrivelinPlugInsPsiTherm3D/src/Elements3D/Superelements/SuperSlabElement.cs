@@ -1,4 +1,5 @@
 using System;
+using A;
 using System.Text;
 using System.Runtime.Serialization;
 using Brivelin.CyCore;
@@ -151,7 +152,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
         public override void Insert2DRep(ViewMan2D viewMan)
         {
             // Nothing is drawn when the element is not to be placed in this view.
-            if (!MeshUtil.InsertNodeInperspectiveViewMan(this, viewMan))
+            if (!PLL.L(this, viewMan))
                 return;
 
             if (viewMan is ViewManSection)
@@ -165,7 +166,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                 {
                     DrawingPriority = 6;
                     bool isCut;
-                    MeshUtil.IsProjectionSet(this, viewMan, out isCut);
+                    PLL.L(this, viewMan, out isCut);
                     if (isCut)
                         return;
                 }
@@ -336,7 +337,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                     {
                         ISceneNode visuNode = base.GetVisualizationObject();
                         // anzeigen von Makroelementen
-                        MeshUtil.InsertMacroElements(this, visualizationObject);
+                        PLL.L(this, visualizationObject);
                         return visualizationObject;
                     }
                     catch { }
@@ -346,7 +347,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                 // part.
                 ISceneNode visuNodeAll = base.GetVisualizationObject();
                 // anzeigen von Makroelementen
-                MeshUtil.InsertMacroElements(this, SuperProps, visualizationObject);
+                PLL.L(this, SuperProps, visualizationObject);
 
                 // zeichnen der transparenten injections
                 if (transparentSolidList == null) return visualizationObject;
@@ -373,7 +374,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
             {
                 // Exceptions are swallowed, so a failing element is simply missing from the 3D
                 // view.
-                if (MeshUtil.InsertNodeInperspectiveViewMan(this, SuperProps))
+                if (PLL.L(this, SuperProps))
                     base.Insert3DRep(viewMan);
             }
             catch

@@ -1,4 +1,5 @@
 using System;
+using A;
 using System.Runtime;
 using System.Collections.Generic;
 using System.Runtime.Serialization;
@@ -449,7 +450,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue
                 try
                 {
                     base.GetVisualizationObject();
-                    SceneHelper.ApplySelection(this, visualizationObject);
+                    PLL.L(this, visualizationObject);
                     return visualizationObject;
                 }
                 catch
@@ -460,7 +461,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue
             var r = base.GetVisualizationObject();
             // An overridden visualization is returned as is so the U-value colour does not replace
             // the override.
-            if (SceneHelper.IsOverridden(this, visualizationObject))
+            if (PLL.acq(this, visualizationObject))
             {
                 return visualizationObject;
             }
@@ -485,7 +486,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue
                         mat.DiffuseIntensity = 1;
                         mat.SpecularIntensity = 0;
                         mat.BaseTexture = null;
-                        SceneHelper.ApplyColors(this, visualizationObject, color, System.Drawing.Color.Black, 1f, 0);
+                        PLL.L(this, visualizationObject, color, System.Drawing.Color.Black, 1f, 0);
                     }
                 }
             }
