@@ -43,6 +43,15 @@ namespace Brivelin.PlugIns.PsiTherm3D
             get { return (int)LicenseLevel; }
         }
 
+        /// <summary>The licence data: the host's data string of the plug-in, read once a session.</summary>
+        private void P()
+        {
+            if (cc)
+                return;
+            cc = true;
+            v = Application.PlugInHost.GetPluginDataString(this) as string;
+        }
+
         #region Texts
         private string h
         {

@@ -6,6 +6,10 @@ using Brivelin.PrilaZo;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Views;
 using Brivelin.CyAEC.Elements;
+using Brivelin.CyMath;
+using Brivelin.CyMath.Geo3D;
+using Brivelin.CyMath.Collections;
+using Brivelin.CySolid;
 
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
@@ -142,6 +146,46 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 			psiTherm3DCalced = calced;
 		}
 		#endregion
+
+		/// <summary>The lines of the last calculation's protocol.</summary>
+		[NonSerialized]
+		private List<string> protocolLines = new List<string>();
+
+		/// <summary>Shows the protocol of the detail's last calculation.</summary>
+		public void ShowCalculationProtocol()
+		{
+			using (PsiTherm3DCalcProtocol dlg = new PsiTherm3DCalcProtocol())
+			{
+				if (protocolLines != null)
+					dlg.Lines.AddRange(protocolLines);
+				dlg.ButtonBreakShow = false;
+				dlg.FillListView();
+				dlg.ShowDialog();
+			}
+		}
+
+		/// <summary>
+		/// The box around the detail's super elements, in world coordinates or (inViewManCoordinates)
+		/// in those of the view manager.
+		/// </summary>
+		public BBox3 GetBBox(ViewMan2D viewMan, bool inViewManCoordinates)
+		{
+			Vector3List points = new Vector3List();
+			foreach (ISuperElement3D superElement in GetISuperElement3DCollection())
+			{
+				if (superElement.Solids == null)
+					continue;
+				foreach (Solid solid in superElement.Solids)
+				{
+					foreach (Poly3Ex face in solid.FacesPolys())
+					{
+						foreach (Vector3 p in face.Points)
+							points.Add(inViewManCoordinates && viewMan != null ? viewMan.WCtoViewManC(p) : new Vector3(p));
+					}
+				}
+			}
+			return points.Count > 0 ? points.GetBBox() : new BBox3();
+		}
 
 		#region Macro elements
 		/// <summary>The macro elements of the detail's super elements that are no holes.</summary>

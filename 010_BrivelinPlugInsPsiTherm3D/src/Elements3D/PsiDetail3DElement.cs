@@ -290,6 +290,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 			using (PsiTherm3DCalcProtocol dlg = new PsiTherm3DCalcProtocol(this))
 			{
 				dlg.ShowDialog();
+				protocolLines = dlg.GetProtoLines();
 			}
 			return IsCalculated();
 		}

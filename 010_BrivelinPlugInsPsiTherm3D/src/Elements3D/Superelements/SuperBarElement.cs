@@ -1,3 +1,4 @@
+using A;
 using System;
 using System.Text;
 using System.Windows.Forms;
@@ -252,7 +253,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
         public override void Insert2DRep(ViewMan2D viewMan)
         {
             // Elements hidden in this view add nothing, not even the base representation.
-            if (!((ISuperElement3D)this).IsVisibleInView(viewMan))
+            if (!PLL.L(this, viewMan))
             {
                 return;
             }
@@ -268,7 +269,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                     // representation is drawn at priority 6.
                     DrawingPriority = 6;
                     bool alreadyHandled;
-                    ((ISuperElement3D)this).InsertSectionRep(viewMan, out alreadyHandled);
+                    PLL.L(this, viewMan, out alreadyHandled);
                     // When the section drawing has handled the element, the base representation is
                     // skipped so it is not drawn twice.
                     if (alreadyHandled)
@@ -452,7 +453,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                     try
                     {
                         base.GetVisualizationObject();
-                        this.ApplySelectionVisualization(visualizationObject);
+                        PLL.L(this, visualizationObject);
                         return visualizationObject;
                     }
                     catch
@@ -464,7 +465,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                 
                 // SuperProps may be null here; any exception ends up in the outer catch, which
                 // returns the object as built so far.
-                this.ApplySuperElementVisualization(SuperProps, visualizationObject);
+                PLL.L(this, SuperProps, visualizationObject);
 
                 if (transparentSolidList == null)
                 {
@@ -493,7 +494,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
         public override void Insert3DRep(ViewMan3D viewMan)
         {
             // Whether the element shows in 3D is decided by its super-element properties.
-            if (this.IsVisibleIn3D(SuperProps))
+            if (PLL.L(this, SuperProps))
             {
                 base.Insert3DRep(viewMan);
             }
