@@ -687,7 +687,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                                 Plot2DElement plot2d = Plot2DElement.GetPlotData2DFromList(foil.BaseObjectList);
                                 if (plot2d != null)
                                 {
-                                    plot2d.SynchIsoCount(viewMap.ViewMan2D);
+                                    plot2d.CreatePlotWithCutLettering(viewMap.ViewMan2D);
                                     PsiDetail3DElement.UpdateDrawing(theViewRef, data.PsiDetailProps);
                                 }
                             }

@@ -164,7 +164,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 				if (!plot.Plot2DProps.DrawFillColor)
 					return;
 
-				var eList = plot.ProcessInterface(viewMan);
+				var eList = plot.OwnPlotForViewManager(viewMan);
 				if (eList != null)
 				{
 					global::Brivelin.PlugIns.PsiTherm3D.V2D.V2DPsiTherm3DProperties specProps = new global::Brivelin.PlugIns.PsiTherm3D.V2D.V2DPsiTherm3DProperties();

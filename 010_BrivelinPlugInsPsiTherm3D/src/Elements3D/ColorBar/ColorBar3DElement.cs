@@ -292,7 +292,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
             PlotElementList plotPaint = plel.OwnPlot;
             if (plotPaint == null && parent != null)
             {
-                plotPaint = parent.OL(visu);
+                plotPaint = parent.OwnPlotForViewManager(visu);
             }
             if(plotPaint == null)
             {

@@ -361,7 +361,7 @@ public class TemperatureLabel : BChildText
 					// Reads the plot temperature at the x and y of posC only. On success the value
 					// is stored in Temperature, so switching AutoTemp off later keeps the last
 					// value read.
-					if (p2d.GetTemperature(new Vector2(position), ref temp))
+					if (p2d.GetPlotTemperature(new Vector2(position), ref temp))
 					{
 						tlp.Temperature = temp;
 						temp = Math.Round(temp,2);
