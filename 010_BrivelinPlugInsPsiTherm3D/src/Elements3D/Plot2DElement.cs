@@ -737,6 +737,12 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 			return null;			
 		}
 
+		/// <summary>The detail the plot of the foil belongs to; null without a plot or detail.</summary>
+		internal static PsiDetail3DElement GetParentDetailElement(BFoil foil)
+		{
+			return PsiDetail3DElement.GetParentFromPlotElement(GetPlotData2DFromFoil(foil));
+		}
+
 		internal static Plot2DElement GetPlotData2DFromFoil(BFoil baseObject)
 		{
 			try

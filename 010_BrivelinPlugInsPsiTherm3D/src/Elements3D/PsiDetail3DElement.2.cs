@@ -10,6 +10,8 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyMath.Collections;
 using Brivelin.CySolid;
+using Brivelin.PrilaZo.Collections;
+using DraraLio.Fem2DHeat.Plot;
 
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
@@ -185,6 +187,92 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 				}
 			}
 			return points.Count > 0 ? points.GetBBox() : new BBox3();
+		}
+
+		/// <summary>
+		/// The temperature plot of the detail in a 2D view: each mesh element of the calculated
+		/// detail cut with the view manager's plane (z = 0 in its coordinates), the cut polygon
+		/// made of triangles whose corners carry the temperatures interpolated along the cut
+		/// edges. Null before a calculation.
+		/// </summary>
+		internal PlotElementList OwnPlotForViewManager(ViewMan2D viewMan)
+		{
+			if (viewMan == null || !IsCalculated())
+				return null;
+			BaseList<MeshNode> coords = dataMacroMesh.coords;
+			PlotList<PlotElementBase> elements = new PlotList<PlotElementBase>();
+			float minX = float.MaxValue, minY = float.MaxValue, maxX = float.MinValue, maxY = float.MinValue;
+			float minT = float.MaxValue, maxT = float.MinValue;
+			foreach (MacroBaseEle ele in GetMacroElements())
+			{
+				int n = ele.nodes.Length;
+				Vector3[] p = new Vector3[n];
+				for (int i = 0; i < n; i++)
+					p[i] = viewMan.WCtoViewManC(coords[ele.nodes[i]].coord);
+				// The points where the element's node pairs cross the plane, in the plane's x/y.
+				List<HeatNode> cut = new List<HeatNode>();
+				for (int i = 0; i < n; i++)
+				{
+					for (int j = i + 1; j < n; j++)
+					{
+						double zi = p[i].z, zj = p[j].z;
+						if ((zi > 0 && zj > 0) || (zi < 0 && zj < 0) || zi == zj)
+							continue;
+						double f = zi / (zi - zj);
+						double ti = coords[ele.nodes[i]].temperature, tj = coords[ele.nodes[j]].temperature;
+						cut.Add(new HeatNode(p[i].x + f * (p[j].x - p[i].x), p[i].y + f * (p[j].y - p[i].y), ti + f * (tj - ti)));
+					}
+				}
+				List<HeatNode> hull = ConvexHull(cut);
+				for (int i = 1; i + 1 < hull.Count; i++)
+					elements.Add(new PlotTriangleElement(hull[0], hull[i], hull[i + 1], new HeatNode(0f, 0f, 0f), ele.matID));
+				foreach (HeatNode node in hull)
+				{
+					minX = Math.Min(minX, node.X); maxX = Math.Max(maxX, node.X);
+					minY = Math.Min(minY, node.Y); maxY = Math.Max(maxY, node.Y);
+					minT = Math.Min(minT, node.temperature); maxT = Math.Max(maxT, node.temperature);
+				}
+			}
+			if (elements.Count < 1)
+				return null;
+			PlotElementList plot = new PlotElementList(elements);
+			plot.fillColorType = 1;
+			plot.minT = minT;
+			plot.maxT = maxT;
+			// The colour scale spans 1000 steps over the temperature range, as 015's 2D plot has it.
+			plot.scaleT = maxT > minT ? 1000f / (maxT - minT) : 1f;
+			plot.minX = minX;
+			plot.minY = minY;
+			plot.sizeX = maxX - minX;
+			plot.sizeY = maxY - minY;
+			return plot;
+		}
+
+		/// <summary>The convex hull of the points, counter-clockwise (monotone chain); fewer than three give none.</summary>
+		private static List<HeatNode> ConvexHull(List<HeatNode> points)
+		{
+			List<HeatNode> hull = new List<HeatNode>();
+			if (points.Count < 3)
+				return hull;
+			points.Sort((a, b) => a.X != b.X ? a.X.CompareTo(b.X) : a.Y.CompareTo(b.Y));
+			for (int pass = 0; pass < 2; pass++)
+			{
+				int start = hull.Count;
+				for (int k = 0; k < points.Count; k++)
+				{
+					HeatNode pt = points[pass == 0 ? k : points.Count - 1 - k];
+					while (hull.Count >= start + 2 && Cross(hull[hull.Count - 2], hull[hull.Count - 1], pt) <= 0)
+						hull.RemoveAt(hull.Count - 1);
+					hull.Add(pt);
+				}
+				hull.RemoveAt(hull.Count - 1);
+			}
+			return hull.Count < 3 ? new List<HeatNode>() : hull;
+		}
+
+		private static double Cross(HeatNode o, HeatNode a, HeatNode b)
+		{
+			return (a.X - o.X) * (b.Y - o.Y) - (a.Y - o.Y) * (b.X - o.X);
 		}
 
 		#region Macro elements
