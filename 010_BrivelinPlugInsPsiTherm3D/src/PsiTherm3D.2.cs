@@ -744,23 +744,24 @@ namespace Brivelin.PlugIns.PsiTherm3D
                                 }
                             }
                         }
-                        PsiTherm3DReport report = new PsiTherm3DReport(L);
+                        // The sources hold one report, the detail's protocol (ProtocolControl): each kind prints it.
+                        ProtocolControl report = new ProtocolControl(L);
                         // An unknown print type creates the report but prints nothing.
                         if (M == A.CLL.L(0x20d6))
                         {
-                            report.PrintPlanerReport();
+                            report.PrintProtocol();
                         }
                         else if (M == A.CLL.L(0x230f))
                         {
-                            report.Print();
+                            report.PrintProtocol();
                         }
                         else if (M == A.CLL.L(0x232e))
                         {
-                            report.PrintReportfromControlCenter();
+                            report.PrintProtocol();
                         }
                         else if (M == A.CLL.L(0x2351))
                         {
-                            report.PrintReportfromControlCenterUniversal();
+                            report.PrintProtocol();
                         }
                     }
                 }

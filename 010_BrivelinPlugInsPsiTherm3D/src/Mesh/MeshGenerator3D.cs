@@ -127,7 +127,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 						}
 					}
 
-					MeshBoundaryElement boundaryElement = element as MeshBoundaryElement;
+					IPsiTherm3DCalculationElement boundaryElement = element as IPsiTherm3DCalculationElement;
 					if (boundaryElement != null && boundaryElement.MeshBoundaryList != null)
 					{
 						boundaryElement.MeshBoundaryList.Clear();

@@ -344,30 +344,28 @@ namespace Brivelin.PlugIns.PsiTherm3D.Printout {
 
                 // Boundary picture as always
                 if(views.Count > 0) {
-                    // get all help list and merge it
-                    List<HelpObject3D> helpObjectList = detail.HelpObjects();
-
-                    // Boundary conditions from all help objects are merged into one list before
-                    // they are matched to results.
-                    List<BoundaryCondition3DElement> bc3DList = new List<BoundaryCondition3DElement>();
-                    foreach(HelpObject3D item in helpObjectList) {
-                        bc3DList.AddRange(item.GetBoundaryConditions());
-                    }
+                    // The boundary definitions (type and table entries) of the detail's boundary
+                    // elements.
+                    List<Elements3D.Boundarys.BoundaryTypesTemp> boundaryDefinitions = detail.GetBoundaryDefinitions();
 
                     // count of BC
                     for(int i = 0; i < detail.ResultsPsiCalc.BoundaryListPsiValues.Count; i++) {
                         Boundary3DItem boundary3D = detail.ResultsPsiCalc.BoundaryListPsiValues[i];
 
                         // search for the BC test list. if exists a bc3D then create a boundary picture
-                        BoundaryCondition3DElement boundary3DElement = null;
-                        // A condition matches a result when its Index equals the result's position
-                        // in BoundaryListPsiValues; the first match wins. A result with no match
+                        Elements3D.Boundarys.BoundaryTypesTemp boundary3DElement = null;
+                        // A definition matches a result when one of its entries carries the
+                        // result's section number; the first match wins. A result with no match
                         // gets no picture.
-                        foreach(BoundaryCondition3DElement item in bc3DList) {
-                            if(item.Index == i) {
-                                boundary3DElement = item;
-                                break;
+                        foreach(Elements3D.Boundarys.BoundaryTypesTemp item in boundaryDefinitions) {
+                            foreach(Elements3D.Boundarys.Boundary4108Entry entry in item.WL()) {
+                                if(entry.id == boundary3D.Number) {
+                                    boundary3DElement = item;
+                                    break;
+                                }
                             }
+                            if(boundary3DElement != null)
+                                break;
                         }
                         // Here views.Count > 0 means a perspective was built for views[0], so view
                         // is set.

@@ -370,33 +370,33 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
             }
             else
             {
-                List<SolidLayer3DElement> solidLayers = detail3Ds.GetSolidLayers();
-                if (solidLayers == null || solidLayers.Count < 1)
+                List<BoundaryTypesTemp> boundaryDefinitions = detail3Ds.GetBoundaryDefinitions();
+                if (boundaryDefinitions == null || boundaryDefinitions.Count < 1)
                     return;
-                // Entries from all solid layers are pooled so a row can be matched to its boundary
-                // by index, whichever layer holds it.
-                List<BoundaryIndexEntry> boundaryEntryList = new List<BoundaryIndexEntry>();
-                foreach (SolidLayer3DElement solidLayer3DElement in solidLayers)
-                    boundaryEntryList.AddRange((IEnumerable<BoundaryIndexEntry>)solidLayer3DElement.GetBoundaryEntries());
+                // Entries from all boundary elements are pooled so a row can be matched to its
+                // boundary by its section number (the entry's id), whichever element holds it.
+                List<Boundary4108Entry> boundaryEntryList = new List<Boundary4108Entry>();
+                foreach (BoundaryTypesTemp boundaryDefinition in boundaryDefinitions)
+                    boundaryEntryList.AddRange(boundaryDefinition.WL());
                 V2DObjectList polygons = new V2DObjectList();
                 // Rows are separated by a gap of one fifth of the text size, which also sets the
                 // margin under the header band.
                 double num1 = legendProps.TextSize * 0.2;
                 double num2 = topLeft.y - num1;
                 string string1 = A.CLL.L(48530);
-                // A result item is shown only if some boundary entry carries its list index; items
+                // A result item is shown only if some boundary entry carries its section number; items
                 // without one are skipped and leave no empty row, since the y position advances
                 // only for drawn rows. With duplicate indices the first entry found wins.
                 for (int index = 0; index < boundary3DitemList.Count; ++index)
                 {
                     Boundary4108Entry boundarys = (Boundary4108Entry)null;
                     Boundary3DItem boundary3Ditem = (Boundary3DItem)null;
-                    foreach (BoundaryIndexEntry boundaryEntry in boundaryEntryList)
+                    foreach (Boundary4108Entry boundaryEntry in boundaryEntryList)
                     {
-                        if (boundaryEntry.Index == index)
+                        if (boundaryEntry.id == boundary3DitemList[index].Number)
                         {
                             boundary3Ditem = boundary3DitemList[index];
-                            boundarys = boundaryEntry.Boundary;
+                            boundarys = boundaryEntry;
                             break;
                         }
                     }

@@ -276,7 +276,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.MathTools.VisibleSurfaceDetection
 						if (OverlapsXY(current, other))
 						{
 							
-							System.Collections.Generic.List<Poly2Ex> differences = A.YZL.abj(A.YZL.SS.M, current.Polygon, other.Polygon);
+							System.Collections.Generic.List<Poly2Ex> differences = Poly2Ex.ClipPoly2Ex(Poly2Clipper.OperationType.Difference, current.Polygon, other.Polygon);
 							if (differences != null && differences.Count > 0)
 							{
 								// An absolute value is never below a negative number, so this
@@ -307,15 +307,15 @@ namespace Brivelin.PlugIns.PsiTherm3D.MathTools.VisibleSurfaceDetection
 					if (covering.Count > 0)
 					{
 						if (covering.Count > 1)
-							covering = A.YZL.P(covering);
+							covering = Poly2Ex.Union(covering);
 
-						IPoly2ExEnumerator coverEnumerator = covering.GetEnumerator();
+						System.Collections.Generic.IEnumerator<Poly2Ex> coverEnumerator = covering.GetEnumerator();
 						while (coverEnumerator.MoveNext())
 						{
 							Poly2Ex cover = coverEnumerator.Current;
 							// Only pieces of the current triangle that fall inside the covers are
 							// kept as visible.
-							System.Collections.Generic.List<Poly2Ex> intersections = A.YZL.abj(A.YZL.SS.L, current.Polygon, cover);
+							System.Collections.Generic.List<Poly2Ex> intersections = Poly2Ex.ClipPoly2Ex(Poly2Clipper.OperationType.Intersection, current.Polygon, cover);
 							if (intersections != null && intersections.Count > 0)
 							{
 								foreach (Poly2Ex intersection in intersections)
