@@ -79,7 +79,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 
 						Application.MDIParent.ActivateToolboxItem(bu);
 
-						Showuserelements(true, e.View.ViewMap.ViewMan.ViewManKey == VIEMAN_PERSPECTIVE_GUID ||
+						TuneOtherViewDependTools(true, e.View.ViewMap.ViewMan.ViewManKey == VIEMAN_PERSPECTIVE_GUID ||
 							e.View.ViewMap.ViewMan.ViewManKey == VIEMAN_SECTIONVIEW_GUID); //show user specific elements
 
 						// bw makes the tool group activation run once per document; ClosedDocument
@@ -100,7 +100,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				else
 				{	//No PSPTherm3D View/Document
 					Application.MDIParent.ActivateToolboxItemDocViewer();
-					Showuserelements(false, false); //hide user specific elements
+					TuneOtherViewDependTools(false, false); //hide user specific elements
 				}
 
 				//Update size variant panel

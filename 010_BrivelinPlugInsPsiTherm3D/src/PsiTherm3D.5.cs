@@ -55,7 +55,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 {
                     // The isHardCoded flag marks these as built-in defaults rather than properties
                     // found in the registry.
-                    properties = new BarBaseProperties(typeof(SuperBarElement), 0, isHardCoded: true);
+                    properties = new BarBaseProperties(typeof(SuperBarElement), 0, true);
                 }
                 // The passed-in view supplies the document and foil, so the bar is drawn in the
                 // view the command came from.

@@ -517,7 +517,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 }
                 // Chi values are only offered for details whose calculation type is PsiAndLambda.
                 // Other types get an information message and nothing is changed.
-                if (psiDet.DetailProps.CalcType != PsiDetail3DCalcType.PsiAndLambda)
+                if (psiDet.DetailProps.CalcType != ePsiTherm3DTypeOfCalculation.psiValue)
                 {
                     DialogResult dr1 = MessageBox.Show(ResourceHelper.GetString("t_HeatFactorNotExecuted"),
                         ResourceHelper.GetString("t_PsiThermal"), MessageBoxButtons.OK, MessageBoxIcon.Information);

@@ -145,14 +145,43 @@ namespace Brivelin.PlugIns.PsiTherm3D
             doc.SelectObject(foil.BaseObjectList[foil.BaseObjectList.Count - 1] as BaseObject, true);
         }
 
-        /// <summary>A new view of the detail shows what the detail's settings say.</summary>
-        internal static void ActualizeDetailView(IView view, ViewMapGeo viewMap, PsiDetail3DElement detail)
+        /// <summary>
+        /// A view of the detail shows what the detail's settings say (the detail's geometry made
+        /// again first on request).
+        /// </summary>
+        internal static void ActualizeDetailView(IView view, ViewMapGeo viewMap, PsiDetail3DElement detail, bool withSolidGeometry = false)
         {
             if (view == null || detail == null)
                 return;
+            if (withSolidGeometry)
+                detail.UpdateVisualization(true);
             PsiDetail3DElement.UpdateDrawing(view, detail.DetailProps);
         }
         #endregion
+
+        /// <summary>
+        /// A new project's thermal foil gets its detail (with the detail's collision element) when
+        /// it has none yet.
+        /// </summary>
+        private static void IncludeMandatoryElementsOfPsiDetailFoil(string name, IView view, ViewMap3D viewMap, BFoil foil)
+        {
+            if (foil == null || PsiDetail3DElement.Find(foil) != null)
+                return;
+            PsiDetail3DProperties props = Application.BaseProps.FindBaseProperties(typeof(PsiDetail3DElement), 0,
+                typeof(PsiDetail3DProperties)) as PsiDetail3DProperties;
+            if (props == null)
+                props = new PsiDetail3DProperties();
+            PsiDetail3DElement detail = new PsiDetail3DElement(view.Document, props);
+            detail.ConstructSolidGeometry();
+            view.Document.Insert(detail, foil);
+            PsiCollisionProperties prc = Application.BaseProps.FindBaseProperties(typeof(PsiCollisionElement), 0,
+                typeof(PsiCollisionProperties)) as PsiCollisionProperties;
+            if (prc == null)
+                prc = new PsiCollisionProperties(typeof(PsiCollisionElement), 0);
+            PsiCollisionElement collision = new PsiCollisionElement(view.Document, prc);
+            detail.AddChildElement(collision, false);
+            view.Document.Insert(collision, foil);
+        }
 
         #region Guides
         /// <summary>

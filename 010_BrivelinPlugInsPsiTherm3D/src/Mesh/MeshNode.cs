@@ -25,6 +25,12 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             this.type = type;
         }
 
+        /// <summary>An inner grid node (flag 1): it stays where the grid put it.</summary>
+        public bool IsFix
+        {
+            get { return FlagSet.AnyFlagsSet(type, (byte)1); }
+        }
+
         public bool IsOnPlane
         {
             get { return FlagSet.AnyFlagsSet(type, (byte)2); }
