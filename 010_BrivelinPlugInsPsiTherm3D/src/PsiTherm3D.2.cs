@@ -214,7 +214,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                                 foil.BaseObjectList.RemoveByType(typeof(PsiIsoElement), false);
                                 // Redraws the section from the geometry of the document's detail
                                 // after the old result drawings are removed.
-                                PsiTherm3D.ActualizeDetailView(view, view.ViewMap as ViewMapGeo, PsiDetail3DElement.Find(L.Document.ActiveFoil), true);
+                                PsiTherm3D.CreatePlot2DElements(view, view.ViewMap as ViewMapGeo, PsiDetail3DElement.Find(L.Document.ActiveFoil), true);
                                 withSolidGeometry = false;
                             }
                         }

@@ -15,8 +15,7 @@ using Brivelin.PlugIns.PsiTherm3D.Mesh;
 namespace Brivelin.PlugIns.PsiTherm3D
 {
     /// <summary>
-    /// The plug-in's members its tools and forms call: the panel refresh after a tool inserted
-    /// something (as 024's T()), the guides of the detail for the 3D tools, the licence level
+    /// The plug-in's members its tools and forms call: the guides of the detail for the 3D tools, the licence level
     /// and the plug-in's texts.
     /// </summary>
     public partial class PsiTherm3D
@@ -87,46 +86,6 @@ namespace Brivelin.PlugIns.PsiTherm3D
         #endregion
 
         #region Panel
-        /// <summary>
-        /// The main panel takes the detail of its view again and is shown in the toolbox (the
-        /// buttons follow the detail's settings).
-        /// </summary>
-        internal static void SetPluginContext()
-        {
-            try
-            {
-                if (bu == null || bu.TheViewRef == null)
-                    return;
-                PsiDetail3DElement detail = PsiDetail3DElement.Find(bu.TheViewRef.ViewMap.ViewFoil as BFoil);
-                if (detail == null)
-                    detail = GetActivePsiDetail3DElement();
-                if (detail == null)
-                    return;
-                bu.SetPsiDetailPropertiesReference(detail.DetailProps, bu.TheViewRef);
-                Application.MDIParent.ActivateToolboxItem(bu);
-            }
-            catch (Exception ex)
-            {
-                Logging.Log(null, ex.StackTrace, LoggingType.Error);
-            }
-        }
-
-        /// <summary>After a tool inserted an element: the panel shows the detail's lists again.</summary>
-        internal static void UpdateList3D()
-        {
-            SetPluginContext();
-        }
-
-        internal static void Update()
-        {
-            SetPluginContext();
-        }
-
-        internal static void SetWorkingLayer()
-        {
-            SetPluginContext();
-        }
-
         /// <summary>The active detail is shown again in its views (a new legend or plot element).</summary>
         internal static void InvalidatePostprocessing()
         {
@@ -146,15 +105,14 @@ namespace Brivelin.PlugIns.PsiTherm3D
         }
 
         /// <summary>
-        /// A view of the detail shows what the detail's settings say (the detail's geometry made
-        /// again first on request).
+        /// A new view of the detail gets the detail's plot elements and shows what the detail's
+        /// settings say.
         /// </summary>
-        internal static void ActualizeDetailView(IView view, ViewMapGeo viewMap, PsiDetail3DElement detail, bool withSolidGeometry = false)
+        internal static void ActualizeDetailView(IView view, ViewMapGeo viewMap, PsiDetail3DElement detail)
         {
             if (view == null || detail == null)
                 return;
-            if (withSolidGeometry)
-                detail.UpdateVisualization(true);
+            CreatePlot2DElements(view, viewMap, detail, true);
             PsiDetail3DElement.UpdateDrawing(view, detail.DetailProps);
         }
         #endregion

@@ -248,6 +248,29 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 			return plot;
 		}
 
+		/// <summary>
+		/// The tool tip of the detail's elements in a 2D view with a temperature plot: the place
+		/// under the cursor and the temperature of the plot's nearest node (as 024's detail has
+		/// it); null elsewhere.
+		/// </summary>
+		public ObjectToolTipInfo GetSuperElementToolTipInfo(System.Drawing.Point point, ViewMapGeo viewMap)
+		{
+			ViewMap2D viewMap2D = viewMap as ViewMap2D;
+			if (viewMap2D == null)
+				return null;
+			Plot2DElement plot = Plot2DElement.GetPlotData2DFromFoil(viewMap2D.ViewFoil);
+			PlotElementList femPlot = plot == null ? null : plot.OwnPlotForViewManager(viewMap2D.ViewMan2D);
+			if (femPlot == null)
+				return null;
+			Vector2 vector = viewMap2D.DCtoViewManC(point);
+			HeatNode heatNode = femPlot.FindNearestNode(vector.x, vector.y, 0.1);
+			if (heatNode == null)
+				return null;
+			ObjectToolTipInfo info = new ObjectToolTipInfo();
+			info.ToolTipText = string.Format("{0:F3} / {1:F3}: {2:F2} °C", vector.x, vector.y, heatNode.temperature);
+			return info;
+		}
+
 		/// <summary>The convex hull of the points, counter-clockwise (monotone chain); fewer than three give none.</summary>
 		private static List<HeatNode> ConvexHull(List<HeatNode> points)
 		{

@@ -316,7 +316,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
                                     DisposeVisualizationObject(false);
                                 // On destroy, the parent detail's rectangle caches are cleared so
                                 // stale bounds of this element are not reused.
-                                ParentDetail.ClearRectCaches(false);
+                                ParentDetail.DirtyMacroMesh(false);
                             }
                             break;
                         case BaseObjectEventDescription.PropertyChanged:

@@ -784,7 +784,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
                 else
                     this.document.Insert(el, this.foil, this.undoText);
 
-                PsiTherm3D.SetWorkingLayer();
+                PsiTherm3D.UpdatePsiTherm3DCtrlForm();
             }
             catch (Exception ex)
             {

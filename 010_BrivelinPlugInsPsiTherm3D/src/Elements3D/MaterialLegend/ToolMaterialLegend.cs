@@ -183,7 +183,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
                 else
                     document.Insert( materialLegend3DElement, foil, undoText );
 
-                PsiTherm3D.Update();
+                PsiTherm3D.UpdatePsiTherm3DCtrlForm();
             }
             catch( System.Exception e )
             {

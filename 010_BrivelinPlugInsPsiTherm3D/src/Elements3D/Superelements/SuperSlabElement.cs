@@ -237,7 +237,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
         {
             try
             {
-                ObjectToolTipInfo objToolTipInfo = ParentDetail.GetCutElementToolTip(point, viewMap);
+                ObjectToolTipInfo objToolTipInfo = ParentDetail.GetSuperElementToolTipInfo(point, viewMap);
                 if (objToolTipInfo != null) return objToolTipInfo;
 
                 return base.GetToolTipInfoCustomize(point, viewMap);

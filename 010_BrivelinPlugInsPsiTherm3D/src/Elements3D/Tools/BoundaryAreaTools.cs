@@ -204,7 +204,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 			// the values just used.
 			CopyDataToEle(aec as BoundarySlabElement, DefaultProps[0] as BoundaryPropertries3D);
             // Refreshes the element list so the new slab shows up.
-            PsiTherm3D.UpdateList3D();
+            PsiTherm3D.UpdatePsiTherm3DCtrlForm();
 		}
 
 		/// <summary>
@@ -297,7 +297,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 		{
 			// The element's boundary values flow back into DefaultProps[0] as remembered defaults.
 			BoundarySlabToolPolyOnPlane.CopyDataToEle(aec as BoundarySlabElement, DefaultProps[0] as BoundaryPropertries3D);
-            PsiTherm3D.UpdateList3D();
+            PsiTherm3D.UpdatePsiTherm3DCtrlForm();
 		}
 
 		protected override Tool.Result ResetTool()

@@ -178,7 +178,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 						roof.ConstructSolidGeometry();
 						doc.Insert(roof, foil, undoText);
 						
-						PsiTherm3D.UpdateList3D();
+						PsiTherm3D.UpdatePsiTherm3DCtrlForm();
 					}
 					else
 					{

@@ -204,7 +204,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 							if (psiDetail3DElement.DetailProps.DrawLabels == false)
 							{
 								psiDetail3DElement.DetailProps.DrawLabels = true;
-								PsiTherm3D.SetPluginContext();
+								PsiTherm3D.UpdatePsiTherm3DCtrlForm();
 								PsiDetail3DElement.UpdateDrawing(startViewMap.View, psiDetail3DElement.DetailProps);
 							}
 
