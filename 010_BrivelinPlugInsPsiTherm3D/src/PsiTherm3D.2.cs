@@ -214,7 +214,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                                 foil.BaseObjectList.RemoveByType(typeof(PsiIsoElement), false);
                                 // Redraws the section from the geometry of the document's detail
                                 // after the old result drawings are removed.
-                                PsiTherm3D.L(view, view.ViewMap as ViewMapGeo, PsiDetail3DElement.Find(L.Document.ActiveFoil), true);
+                                PsiTherm3D.CreatePlot2DElements(view, view.ViewMap as ViewMapGeo, PsiDetail3DElement.Find(L.Document.ActiveFoil), true);
                                 withSolidGeometry = false;
                             }
                         }
@@ -687,7 +687,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                                 Plot2DElement plot2d = Plot2DElement.GetPlotData2DFromList(foil.BaseObjectList);
                                 if (plot2d != null)
                                 {
-                                    plot2d.SynchIsoCount(viewMap.ViewMan2D);
+                                    plot2d.CreatePlotWithCutLettering(viewMap.ViewMan2D);
                                     PsiDetail3DElement.UpdateDrawing(theViewRef, data.PsiDetailProps);
                                 }
                             }
@@ -744,23 +744,24 @@ namespace Brivelin.PlugIns.PsiTherm3D
                                 }
                             }
                         }
-                        PsiTherm3DReport report = new PsiTherm3DReport(L);
+                        // The sources hold one report, the detail's protocol (ProtocolControl): each kind prints it.
+                        ProtocolControl report = new ProtocolControl(L);
                         // An unknown print type creates the report but prints nothing.
                         if (M == A.CLL.L(0x20d6))
                         {
-                            report.PrintPlanerReport();
+                            report.PrintProtocol();
                         }
                         else if (M == A.CLL.L(0x230f))
                         {
-                            report.Print();
+                            report.PrintProtocol();
                         }
                         else if (M == A.CLL.L(0x232e))
                         {
-                            report.PrintReportfromControlCenter();
+                            report.PrintProtocol();
                         }
                         else if (M == A.CLL.L(0x2351))
                         {
-                            report.PrintReportfromControlCenterUniversal();
+                            report.PrintProtocol();
                         }
                     }
                 }

@@ -28,6 +28,7 @@ using Brivelin.PlugIns.PsiTherm3D.Views;
 using Brivelin.PrilaZo.Win32;
 using Application = Brivelin.CyCore.Application;
 using DortaRo.Elements.MoveAndCopy;
+using DortaRo.Common.Tools;
 
 
 namespace Brivelin.PlugIns.PsiTherm3D
@@ -516,7 +517,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 }
                 // Chi values are only offered for details whose calculation type is PsiAndLambda.
                 // Other types get an information message and nothing is changed.
-                if (psiDet.DetailProps.CalcType != PsiDetail3DCalcType.PsiAndLambda)
+                if (psiDet.DetailProps.CalcType != ePsiTherm3DTypeOfCalculation.psiValue)
                 {
                     DialogResult dr1 = MessageBox.Show(ResourceHelper.GetString("t_HeatFactorNotExecuted"),
                         ResourceHelper.GetString("t_PsiThermal"), MessageBoxButtons.OK, MessageBoxIcon.Information);
@@ -545,18 +546,18 @@ namespace Brivelin.PlugIns.PsiTherm3D
                         return;
                     }
                 }
-                DlgChiValues dlg = new DlgChiValues(psiDet);
+                ChiValueForm dlg = new ChiValueForm(psiDet);
                 if (dlg.ShowDialog() == DialogResult.OK)
                 {
                     PsiDetail3DProperties cProp = psiDet.DetailProps;
-                    UValueRowDataList uValueList = dlg.valueList;
+                    HLL uValueList = dlg.L;
                     if (uValueList != null)
                     {
                         // The stored U-value list is rebuilt from the dialog, keeping only rows
                         // that are not frozen. Each kept row is copied, so later edits in the
                         // dialog do not reach the properties.
                         cProp.ChiUValueList.Clear();
-                        foreach(UValueRowData row in uValueList.List)
+                        foreach(UValueRowData row in uValueList.UValues)
                         {
                             if (!row.IsFrozen)
                             {
@@ -564,9 +565,8 @@ namespace Brivelin.PlugIns.PsiTherm3D
                                 cProp.ChiUValueList.Add(uVR);
                             }
                         }
-                        // The psi list takes values from every row, frozen ones included, unlike
-                        // the U-value list above.
-                        cProp.ChiPsiValueList.CopyValuesFrom(uValueList.List);
+                        // The psi list takes the wizard's psi rows.
+                        cProp.ChiPsiValueList.CopyValuesFrom(uValueList.PsiValues);
                         // The psi value is derived from the chi values just stored, so it must run
                         // after both lists are updated and before the protocol is shown.
                         bool ret = psiDet.CalculatePsiValueFromChi();
@@ -622,9 +622,9 @@ namespace Brivelin.PlugIns.PsiTherm3D
             // The control form is created once here, and both property-change events are wired
             // before it is added to the toolbox.
             bu.OnChangeDrawingProperties +=
-                new PsiTherm3DEvents.OnChangeDrawingPropertiesEventHandler(psiTherm3DCrtrl_OnChangeDrawingProperties);
+                new PsiTherm3DEvents.OnChangeDrawingPropertiesEventHandler(L);
             bu.OnChangeCalculateProperties +=
-               new PsiTherm3DEvents.OnChangeCalculatePropertiesEventHandler(psiTherm3DCrtrl_OnChangeCalculateProperties);
+               new PsiTherm3DEvents.OnChangeCalculatePropertiesEventHandler(M);
             ToolboxItemData toolboxitemdata = new ToolboxItemData(bu, message, bm);
             Application.MDIParent.AddToolboxItem(toolboxitemdata);
         }
