@@ -24,10 +24,9 @@ namespace Brivelin.PlugIns.Diagnostics.Tests
             return (T)owner.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(owner);
         }
 
-        /// <summary>Waits on the scene's geometry nodes: the browser lists the materials whose reference count is above
-        /// zero, and only a geometry node counts a material in; SceneManager.CreateGeometryNode asks for the scene-node
-        /// factory named "" and no file holds a scene-node factory, so the room solid's material stays at zero.</summary>
-        [Fact(Skip = "SceneManager.CreateGeometryNode finds no scene-node factory: no material in use is counted")]
+        /// <summary>The browser lists the materials whose reference count is above zero, and only a geometry node counts a
+        /// material in: the room solid's node is made here as a 3D view makes it.</summary>
+        [Fact]
         public void TheMaterialsInUseInADocumentAreListedWithTheirUsers()
         {
             // the core and the AEC library started as the program starts them (here, not as a collection fixture: the
@@ -56,7 +55,10 @@ namespace Brivelin.PlugIns.Diagnostics.Tests
             corners.Add(new Vector2(0, 3));
             BRoom room = new BRoom(doc, story, new Poly2(corners, true), new WallSegmentList());
             RoomSolid solid = new RoomSolid(doc, room);
+            // its solid built as the story builds its elements', and its scene node as a 3D view builds it
+            solid.ConstructSolidGeometry();
             doc.Insert(solid, doc.Views[0].ActiveFoil, Document.UndoMode.CreateItem);
+            solid.GetVisualizationObject();
             IMaterial used = solid.VisualizationMaterials[0];
 
             using (DocBrowser browser = new DocBrowser())

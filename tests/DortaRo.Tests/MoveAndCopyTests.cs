@@ -36,6 +36,7 @@ namespace DortaRo.Tests
             Application.Initialize();
             Application.RegisterCoreBaseObjectTypes();
             Application.RegisterCoreBaseProperties();
+            Brivelin.MeltaBex.Public.SceneManager.StartupInitialize();
             Application.MDIParent = Host;
             Host.Show();
         }
@@ -73,7 +74,7 @@ namespace DortaRo.Tests
 
         // Two copies of a bar from (0,0,0) to (2,0,0) by (0,3,0): the first lies 3 from the
         // original, the second 6; the original stays.
-        [Fact(Skip = "the tool's 3D cursor (Cursor3dUniversal) takes its node from SceneManager.CreateGroupNode, which asks for the scene-node factory named \"\" and gets null (README: jobs that fail only because a hidden string is absent), so the tool can't be made")]
+        [Fact]
         public void MoveAndCopyByAVectorPlacesEachCopyOneStepFurther()
         {
             Application.DocManager.NewDocument(false, null);
