@@ -295,7 +295,7 @@ namespace Brivelin.CyApp
 		            // state, and then sets the button's Checked from the setting. The button
 		            // therefore shows the setting even if the two had drifted apart.
 		            Brivelin.CyCore.Application.Settings.Grid.Enabled = !Brivelin.CyCore.Application.Settings.Grid.Enabled;
-		            Brivelin.CyCore.Application.Settings.Grid.InvokeEvent(DialogDataEventType.AppliedToData, Brivelin.CyCore.Application.Settings, null);
+		            Brivelin.CyCore.Application.Settings.Grid.InvokeEvent(DialogDataEventType.AppliedToObject, Brivelin.CyCore.Application.Settings, null);
 		            StateButtonTool gridButton = bu.Tools[A.MR.L(5954)] as StateButtonTool;
 		            if(gridButton != null){
 		                gridButton.Checked = Brivelin.CyCore.Application.Settings.Grid.Enabled;
@@ -329,7 +329,7 @@ namespace Brivelin.CyApp
 		            // Toggles the line-width display, notifies the Common settings listeners, and
 		            // syncs the button.
 		            Brivelin.CyCore.Application.Settings.Common.ShowLineWidth = !Brivelin.CyCore.Application.Settings.Common.ShowLineWidth;
-		            Brivelin.CyCore.Application.Settings.Common.InvokeEvent(DialogDataEventType.AppliedToData, Brivelin.CyCore.Application.Settings.Common, null);
+		            Brivelin.CyCore.Application.Settings.Common.InvokeEvent(DialogDataEventType.AppliedToObject, Brivelin.CyCore.Application.Settings.Common, null);
 		            StateButtonTool lineWidthButton = bu.Tools[A.MR.L(5972)] as StateButtonTool;
 		            if(lineWidthButton != null){
 		                lineWidthButton.Checked = Brivelin.CyCore.Application.Settings.Common.ShowLineWidth;
@@ -341,7 +341,7 @@ namespace Brivelin.CyApp
 		        if(button == MouseButtons.Left){
 		            // Same pattern for guide visibility.
 		            Brivelin.CyCore.Application.Settings.Common.ShowGuides = !Brivelin.CyCore.Application.Settings.Common.ShowGuides;
-		            Brivelin.CyCore.Application.Settings.Common.InvokeEvent(DialogDataEventType.AppliedToData, Brivelin.CyCore.Application.Settings.Common, null);
+		            Brivelin.CyCore.Application.Settings.Common.InvokeEvent(DialogDataEventType.AppliedToObject, Brivelin.CyCore.Application.Settings.Common, null);
 		            StateButtonTool guidesButton = bu.Tools[A.MR.L(5999)] as StateButtonTool;
 		            if(guidesButton != null){
 		                guidesButton.Checked = Brivelin.CyCore.Application.Settings.Common.ShowGuides;
