@@ -676,6 +676,10 @@ namespace Brivelin.CyApp
                 {
                     toolbar = MainToolbarsManager.Toolbars[MyResources.GetString("MDIParentForm_MainMDI_Construct_Toolbar_Interval")];
                 }
+                else if (toolBar == ApplicationToolbars.Window)
+                {
+                    toolbar = bv;	// the window toolbar (the core's graphics and perspective view tools)
+                }
                 if (toolbar == null)
                 {
                     // unknown toolbar

@@ -133,7 +133,8 @@ namespace Brivelin.CyApp
 		private UltraToolbar m_ultraToolbarMenus { get { return cc; } }
 		private readonly List<KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>>> _toolsHandlers = new List<KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>>>();
 		private readonly List<FormExecutionV1> _menuEntryHandlers = new List<FormExecutionV1>();
-		private readonly Dictionary<string, ToolsData> _toolsEntriesByToolID = new Dictionary<string, ToolsData>();
+		// the tools ToolbarAddTool and MenuebarAddTool placed, by key (AddToolToCollection fills bf)
+		private List<KeyValuePair<string, ToolsData>> _toolsEntriesByToolID { get { return bf; } }
 		private Brivelin.CyCore.Collections.StringObjectDictionary m_contextMenus;
 		private Brivelin.CyCore.Collections.StringObjectDictionary m_contextSelectMenus;
 		private Brivelin.CyCore.Collections.StringObjectDictionary m_pluginsMenus;
