@@ -1,0 +1,110 @@
+using System;
+using System.Linq;
+using System.Reflection;
+using Infragistics.Win.UltraWinToolbars;
+using Brivelin.CyCore;
+using Brivelin.CyCore.Graphics2D;
+using Brivelin.CyMath;
+using Xunit;
+
+namespace Brivelin.CyApp.Tests
+{
+    /// <summary>The edit, view-control and window tools of a document, clicked by their keys.</summary>
+    [Collection("app")]
+    public class EditTests
+    {
+        private readonly AppFixture app;
+
+        public EditTests(AppFixture app)
+        {
+            this.app = app;
+        }
+
+        private static Document NewDocument(out IView view)
+        {
+            Application.DocManager.NewDocument(false, null);
+            AppFixture.Pump();
+            Document doc = (Document)Application.DocList[Application.DocList.Count - 1];
+            view = doc.Views[0];
+            return doc;
+        }
+
+        private static BaseLine Line(Document doc, IView view, double x)
+        {
+            var line = new BaseLine(doc, false, new Vector3(x, 0, 0), new Vector3(x + 3, 4, 0), new Line2DProperties(typeof(BaseLine), 0));
+            doc.Insert(line, view.ActiveFoil);
+            return line;
+        }
+
+        [Fact]
+        public void GroupAndUngroupTheSelectedLines()
+        {
+            IView view;
+            Document doc = NewDocument(out view);
+            BaseLine a = Line(doc, view, 0), b = Line(doc, view, 10);
+            doc.SelectObject(a, true);
+            doc.SelectObject(b, false);
+
+            app.Click(AppFixture.Key(7301));
+            Assert.NotNull(a.Group);
+            Assert.Same(a.Group, b.Group);
+
+            doc.SelectObject((BaseObject)a.Group, true);
+            app.Click(AppFixture.Key(7326));
+            Assert.Null(a.Group);
+            Assert.Null(b.Group);
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
+        }
+
+        [Fact]
+        public void DrawOrderForwardAddsOneAndToFrontSetsTwenty()
+        {
+            IView view;
+            Document doc = NewDocument(out view);
+            BaseLine line = Line(doc, view, 0);
+            int before = line.DrawingPriority;
+            doc.SelectObject(line, true);
+
+            app.Click(AppFixture.Key(7227));
+            Assert.Equal(before + 1, line.DrawingPriority);
+            app.Click(AppFixture.Key(7153));
+            Assert.Equal(20, line.DrawingPriority);
+            app.Click(AppFixture.Key(7190));
+            Assert.Equal(0, line.DrawingPriority);
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
+        }
+
+        [Fact]
+        public void TheGridToggleSwitchesTheDocumentsGrid()
+        {
+            IView view;
+            Document doc = NewDocument(out view);
+            var top = doc.DocumentGroup.BaseObjectList.Cast<object>().ToList();
+            BGridRectangular grid = top.OfType<BGridRectangular>().Concat(top.OfType<BFoil>()
+                .SelectMany(f => f.BaseObjectList.Cast<object>()).OfType<BGridRectangular>()).First();
+            FieldInfo enabled = typeof(BGridRectangular).GetField("enabled", BindingFlags.Instance | BindingFlags.NonPublic);
+            bool before = Application.Settings.Grid.Enabled;
+
+            app.Click(AppFixture.Key(5954));
+            Assert.Equal(!before, Application.Settings.Grid.Enabled);
+            Assert.Equal(!before, (bool)enabled.GetValue(grid));
+            app.Click(AppFixture.Key(5954));
+            Assert.Equal(before, (bool)enabled.GetValue(grid));
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
+        }
+
+        [Fact]
+        public void TheGraphicsViewToolOnTheWindowToolbarOpensAView()
+        {
+            IView view;
+            Document doc = NewDocument(out view);
+            int views = doc.Views.Count;
+            string key = Brivelin.CyCore.ResourceHelper.GetGuid("IDM_NEW_GRAPHICS_VIEW").ToString();
+            Assert.True(app.Toolbars.Toolbars.Cast<UltraToolbar>().Any(t => t.Tools[key] != null));
+
+            app.Click(key);
+            Assert.Equal(views + 1, doc.Views.Count);
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
+        }
+    }
+}
