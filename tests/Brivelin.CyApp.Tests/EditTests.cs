@@ -106,5 +106,22 @@ namespace Brivelin.CyApp.Tests
             Assert.Equal(views + 1, doc.Views.Count);
             Assert.True(Application.DocManager.CloseDocument(null, doc));
         }
+
+        [Fact]
+        public void CutTakesTheSelectionAndPasteInsertsACopy()
+        {
+            IView view;
+            Document doc = NewDocument(out view);
+            BaseLine line = Line(doc, view, 0);
+            doc.SelectObject(line, true);
+
+            app.Click(AppFixture.Key(9405));
+            Assert.Null(doc.FindBaseObjectByGuid(line.ObjectGuid));
+            Assert.Equal(1, Application.CopyBuffer.Count);
+            app.Click(AppFixture.Key(9421));
+            Assert.Equal(1, doc.DocumentGroup.BaseObjectList.Cast<object>().OfType<BFoil>()
+                .SelectMany(f => f.BaseObjectList.Cast<object>()).OfType<BaseLine>().Count());
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
+        }
     }
 }
