@@ -242,6 +242,12 @@ namespace Brivelin.CyCore
         public ViewCollList Views =>
             this.docViewList;
 
+        /// <summary>
+        /// The foil of the active view when that view shows this document, else null.
+        /// </summary>
+        public BFoil ActiveFoil =>
+            Application.ActiveDocument == this ? Application.ActiveFoil : null;
+
         public int VisibleViewCount
         {
             get
@@ -3813,7 +3819,9 @@ namespace Brivelin.CyCore
         public enum UndoMode
         {
             None,
-            CreateItem
+            CreateItem,
+            // names of another version 010 uses
+            WithoutUndo = None
         }
     }
 }

@@ -17,5 +17,7 @@ public enum eBatiNumericValueType
     Common = Nothing,
     None = Nothing,
     AbsoluteValue = Nothing,
-    GeoLenMeter = Length
+    GeoLenMeter = Length,
+    // name of another version 010 uses
+    Value = Nothing
 }
