@@ -210,7 +210,7 @@ namespace Brivelin.CyApp
 			// File
 			PopupMenuTool file = Popup(9215, this.bt);
 			Add(file, Button(6048), Button(6039), Button(9242), Button(9262), Button(9251), Button(9275));
-			Add(file, Button(9290));
+			Add(file, Button(9290), Button(11860));	// view as picture: a 2D view's bitmap, a 3D view's render (not on the 3D toolbar, which a 2D view disables)
 			PopupMenuTool print = Popup(7732, null);
 			Add(print, Button(9352), Button(9363));
 			Add(file, print);
@@ -269,7 +269,7 @@ namespace Brivelin.CyApp
 			this.ck.ValueList = new ValueList();
 			this.MainToolbarsManager.Tools.Add(this.ck);
 			Add(this.bw, display, State(5731, false), State(5750, true), background, this.ck, Button(11783),
-				Button(11883), Button(11812), Button(11829), Button(11860), Button(11920), Button(11951), Button(11980));
+				Button(11883), Button(11812), Button(11829), Button(11920), Button(11951), Button(11980));
 
 			// Window
 			PopupMenuTool window = Popup(9804, this.bt);
