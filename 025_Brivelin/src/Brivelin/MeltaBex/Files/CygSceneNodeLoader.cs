@@ -24,7 +24,7 @@ namespace Brivelin.MeltaBex.Files
 		{
 			m_SupportedFileTypes = new FileTypeDescriptionList(1);
 			m_SupportedFileTypes.Add(new FileTypeDescription(ResourceHelper.GetString(StaticKeys.FileTypeDescriptionCygAllInOne),
-				StaticKeys.FileExtensionCygAllInOne));
+				StaticKeys.FileExtensionCygAllInOne, "c1obj"));
 		}
 
 		#region ILoader Members
