@@ -43,5 +43,26 @@ namespace Brivelin.CyAEC.Tests
             Assert.Empty(wall.Openings);
             Assert.Equal(full, wall.Solids[0].Volume(), 6);
         }
+
+        [Fact]
+        public void AWindowFromTheCatalogIsCutOutOfItsWall()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseWall wall = Aec.InsertWall(doc, story, 0, 0, 4, 0);
+            double full = wall.Solids[0].Volume();
+            // the window object the catalog ships, chosen as the property page's file browser sets it
+            BaseWindowProperties props = new BaseWindowProperties();
+            props.ObjectFile = System.IO.Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, "Catalog/aec/Windows/Window.c1obj");
+            Transform3D place = new Transform3D();
+            place.Move(new Vector3(2, 0, 1.5));
+            BaseWindow window = new BaseWindow(doc, wall, place, new Vector3(0, -1, 0), new System.Collections.ArrayList { props }, false);
+            wall.AddChildElement(window, false);
+            doc.Insert(window, story.CurrentFoil, Document.UndoMode.CreateItem);
+
+            Assert.NotNull(window.ElementContour);
+            Assert.True(wall.Openings.Contains(window));
+            Assert.Equal(full - window.Width * window.Height * wall.Thickness, wall.Solids[0].Volume(), 6);
+        }
     }
 }
