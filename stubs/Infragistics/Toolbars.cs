@@ -496,8 +496,11 @@ namespace Infragistics.Win.UltraWinToolbars
             bool imageOnly = image != null && (shared.DisplayStyle == ToolDisplayStyle.Default || shared.DisplayStyle == ToolDisplayStyle.ImageOnlyOnToolbars);
             if (root is PopupMenuTool popup)
             {
-                var drop = new ToolStripDropDownButton(shared.Caption, image) { Enabled = shared.Enabled, ToolTipText = shared.ToolTipText ?? shared.Caption,
-                    DisplayStyle = imageOnly ? ToolStripItemDisplayStyle.Image : ToolStripItemDisplayStyle.ImageAndText };
+                // a segmented pop-up is a button (its click is the tool's) beside its drop-down arrow
+                ToolStripDropDownItem drop = popup.DropDownArrowStyle == DropDownArrowStyle.Segmented ? (ToolStripDropDownItem)new ToolStripSplitButton(shared.Caption, image) : new ToolStripDropDownButton(shared.Caption, image);
+                drop.Enabled = shared.Enabled; drop.ToolTipText = shared.ToolTipText ?? shared.Caption;
+                drop.DisplayStyle = imageOnly ? ToolStripItemDisplayStyle.Image : ToolStripItemDisplayStyle.ImageAndText;
+                if (drop is ToolStripSplitButton split) split.ButtonClick += (s, e) => manager.OnToolClick(root);
                 AddMenuItems(drop.DropDownItems, popup.Tools);
                 return drop;
             }
@@ -567,7 +570,8 @@ namespace Infragistics.Win.UltraWinToolbars
                 }
                 var item = new ToolStripMenuItem(shared.Caption, ImageOf(shared, false)) { Enabled = shared.Enabled, Checked = root.Checked };
                 if (root is PopupMenuTool popup) AddMenuItems(item.DropDownItems, popup.Tools);
-                else { var tool = root; item.Click += (s, e) => { if (tool is StateButtonTool) tool.Checked = !tool.Checked; manager.OnToolClick(tool); }; }
+                // a pop-up holding no tools clicks as a button
+                if (item.DropDownItems.Count == 0) { var tool = root; item.Click += (s, e) => { if (tool is StateButtonTool) tool.Checked = !tool.Checked; manager.OnToolClick(tool); }; }
                 items.Add(item);
             }
         }
