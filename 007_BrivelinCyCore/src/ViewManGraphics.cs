@@ -25,6 +25,12 @@ namespace Brivelin.CyCore
 		}
 
 		/// <summary>
+		/// A graphics view draws into its own view foil (the plug-ins make it the active foil), so what is drawn there
+		/// belongs to this view, as in a section view: the other views don't show that foil.
+		/// </summary>
+		public override bool PrefersViewSpecific { get { return true; } }
+
+		/// <summary>
 		/// Takes the scale of the view the graphics view is opened from (when that is a 2D view).
 		/// </summary>
 		public void InitializeFromView(IView parentView)

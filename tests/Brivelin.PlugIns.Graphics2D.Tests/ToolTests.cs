@@ -1,6 +1,8 @@
 using System.Linq;
+using System.Reflection;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Graphics2D;
+using Brivelin.CyCore.PlugIn;
 using Brivelin.CyCore.Tests;
 using Brivelin.CyCore.Tools;
 using Brivelin.CyMath;
@@ -160,6 +162,22 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             BasePoly poly = Assert.Single(ObjectsOf<BasePoly>(doc));
             Assert.True(poly.Polygon.Closed);
             Assert.Equal(3, poly.Polygon.PointCount);
+        }
+
+        /// <summary>The 2D graphics project start makes a view that draws into its own view foil; a line drawn there is
+        /// shown in that view.</summary>
+        [Fact]
+        public void ALineDrawnInTheProjectStartsGraphicsViewIsShownThere()
+        {
+            Application.DocManager.NewDocument(false, null);
+            Document doc = (Document)Application.DocList[Application.DocList.Count - 1];
+            ProjectStartCategorieEventArgs start = new ProjectStartCategorieEventArgs(null, doc, doc.Views[0].ActiveFoil, 1.0);
+            typeof(Graphics2D).GetMethod("CreateGraphics2DView", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(new Graphics2D(), new object[] { start });
+            IView view = (IView)start.returnedData;
+            Feed(doc, new LineTool(doc, view.ActiveFoil, "Line", null, Tool.ExclusiveMode.Exclusive), new Vector3(1, 2, 0), new Vector3(4, 6, 0));
+
+            BaseLine line = Assert.Single(view.ActiveFoil.BaseObjectList.Cast<object>().OfType<BaseLine>());
+            Assert.True(((ViewMan2D)view.ViewMap.ViewMan).ObjectV2DDictionary.ContainsKey(line));
         }
     }
 }
