@@ -365,7 +365,7 @@ namespace Brivelin.CyApp
                     }
                     this.au.Add(menuEntry.Key, menuEntry);
 
-                    PopupMenuTool tempTool = this.bt.Tools[MyResources.GetString("MDIParentForm_ToolBase_FILE")] as PopupMenuTool;
+                    PopupMenuTool tempTool = this.bt.Tools[A.MR.L(9215)] as PopupMenuTool;	// the File menu, keyed as the designer makes it
                     if (tempTool != null && ((int)menuEntry.SubCategory) == 110)
                     {
                         PopupMenuTool importTool = tempTool.Tools[MyResources.GetString("MDIParent_Import")] as PopupMenuTool;

@@ -252,6 +252,12 @@ namespace Brivelin.CyApp
                     if (this.m_pluginsToolButtons == null) return false;
                     _item = this.m_pluginsToolButtons.GetByKey(key) as PlugInMenuEntry;
                 }
+                else if (_ownerMenu.Key == MR.L(9215))
+                {
+                    // the File menu: the plug-ins' import entries, which AddPlugInMenuEntry keeps in au
+                    if (this.au == null) return false;
+                    _item = this.au.GetByKey(key) as PlugInMenuEntry;
+                }
                 // The click counts as handled only when the entry has an event handler. An unknown
                 // key or a missing collection returns false.
                 if (_item != null)

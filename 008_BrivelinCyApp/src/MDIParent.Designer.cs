@@ -210,6 +210,11 @@ namespace Brivelin.CyApp
 			PopupMenuTool file = Popup(9215, this.bt);
 			Add(file, Button(6048), Button(6039), Button(9242), Button(9262), Button(9251), Button(9275));
 			Add(file, Button(9290));
+			// the plug-ins' import entries go into this pop-up (AddPlugInMenuEntry looks it up by the same name)
+			PopupMenuTool import = new PopupMenuTool(MyResources.GetString("MDIParent_Import"));
+			import.SharedProps.Caption = ResourceHelper.GetString(import.Key);
+			this.MainToolbarsManager.Tools.Add(import);
+			Add(file, import);
 			PopupMenuTool print = Popup(7732, null);
 			Add(print, Button(9352), Button(9363));
 			Add(file, print);
