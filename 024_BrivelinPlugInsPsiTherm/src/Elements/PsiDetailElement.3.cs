@@ -22,7 +22,6 @@ using Brivelin.PlugIns.PsiTherm.Properties;
 using Brivelin.PlugIns.PsiTherm.V2D;
 using Brivelin.PlugIns.PsiTherm.Mesh;
 using A;
-using AECPlus;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements
 {
@@ -92,8 +91,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
                 BaseObjectCollList superElements = new BaseObjectCollList();
                 BaseObjectCollList boundElements = new BaseObjectCollList();
-                this.CollectSuperAndBoundElements(elements, superElements, boundElements);
-                List<PsiModuleSymbol> psiModuleSymbols = this.GetRectElements(elements, superElements, boundElements, view);
+                PsiDetailElement.SplitObjects(elements, superElements, boundElements);
+                List<PsiModuleSymbol> psiModuleSymbols = PsiDetailElement.ConvertModuleSymbols(elements, superElements, boundElements, view);
 
                 if (superElements.Count < 1)
                 {
@@ -431,7 +430,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                             // boundary is dropped. One line replaces its points. With several, the
                             // first line stays on the element and each further line becomes a
                             // clone.
-                            List<Line2> lines = this.SplitPoly2(clippedBoundElement.Polygon, sens175);
+                            List<Line2> lines = this.ClipPolygonToBorder(clippedBoundElement.Polygon, sens175);
                             if (lines != null)
                             {
                                 if (lines.Count == 0)
@@ -675,7 +674,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 Vector2 boundaryP1 = new Vector2(boundaryObj.Polygon[i]);
                 Vector2 boundaryP2 = new Vector2(boundaryObj.Polygon[nextPoint]);
 
-                Line2 line = GetMatchingLine(this, boundaryP1, boundaryP2);
+                Line2 line = FindSnapLine(this, boundaryP1, boundaryP2);
                 if (line != (Line2)null)
                 {
                     SetDuplicationElementDirection(boundaryP1, boundaryP2, boundaryObj.Polygon, line);
