@@ -1,4 +1,0 @@
-using Xunit;
-
-// GlobalConfig, IOManager and the current folder are process-wide.
-[assembly: CollectionBehavior(DisableTestParallelization = true)]
