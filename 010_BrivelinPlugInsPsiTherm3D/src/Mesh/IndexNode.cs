@@ -8,6 +8,11 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
     {
         public int GlobalIndex;
         public int LowestIndex;
+        /// <summary>
+        /// Indexes of neighbouring nodes. No mesh step fills it; its only reader,
+        /// MeshGenerator3D.removeNodeFromMacroStructure, is called by none.
+        /// </summary>
+        public readonly System.Collections.Generic.List<int> NeighbourIndexes = new System.Collections.Generic.List<int>();
 
         public IndexNode(int globalIndex, int lowestIndex)
         {
