@@ -298,6 +298,61 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 			return (a.X - o.X) * (b.Y - o.Y) - (a.Y - o.Y) * (b.X - o.X);
 		}
 
+		/// <summary>
+		/// The detail's point value from its stored chi lists: L3D (heat flow from inside per
+		/// kelvin) less the sums U*A*F and psi*l*F. False while the calculation gives no L3D.
+		/// </summary>
+		public bool CalculatePsiValueFromChi()
+		{
+			PsiDetail3DProperties props = this.DetailProps;
+			resultsPsiCalc.SumUxAxF = props.ChiUValueList.Sum;
+			resultsPsiCalc.SumPSIxLxF = props.ChiPsiValueList.Sum;
+			double l3D = resultsPsiCalc.L3D;
+			if (l3D == -999)
+				return false;
+			resultsPsiCalc.ChiValue = l3D - resultsPsiCalc.SumUxAxF - resultsPsiCalc.SumPSIxLxF;
+			return true;
+		}
+
+		/// <summary>The edges of the box around the detail's super elements (guides of the 3D tools).</summary>
+		public Line3List GridLines
+		{
+			get
+			{
+				Line3List lines = new Line3List();
+				BBox3 box = GetBBox(null, false);
+				if (box.min.GetDistanceTo(box.max) < 1E-09)
+					return lines;
+				double[] xs = { box.min.x, box.max.x }, ys = { box.min.y, box.max.y }, zs = { box.min.z, box.max.z };
+				foreach (double y in ys)
+					foreach (double z in zs)
+						lines.Add(new Line3(xs[0], y, z, xs[1], y, z));
+				foreach (double x in xs)
+					foreach (double z in zs)
+						lines.Add(new Line3(x, ys[0], z, x, ys[1], z));
+				foreach (double x in xs)
+					foreach (double y in ys)
+						lines.Add(new Line3(x, y, zs[0], x, y, zs[1]));
+				return lines;
+			}
+		}
+
+		/// <summary>The coordinate axes through the origin, over the box around the detail (guides of the 3D tools).</summary>
+		public Line3List AxisLines
+		{
+			get
+			{
+				Line3List lines = new Line3List();
+				BBox3 box = GetBBox(null, false);
+				if (box.min.GetDistanceTo(box.max) < 1E-09)
+					return lines;
+				lines.Add(new Line3(box.min.x, 0, 0, box.max.x, 0, 0));
+				lines.Add(new Line3(0, box.min.y, 0, 0, box.max.y, 0));
+				lines.Add(new Line3(0, 0, box.min.z, 0, 0, box.max.z));
+				return lines;
+			}
+		}
+
 		#region Macro elements
 		/// <summary>The macro elements of the detail's super elements that are no holes.</summary>
 		public List<MacroBaseEle> GetMacroElements()
