@@ -316,7 +316,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
       this.listLabel.AutoMasterMode = LlAutoMasterMode.AsVariables;
       this.listLabel.LicensingInfo = "<LISTLABEL_LICENSING_INFO>";
       // The gray marked text is registered as a read-only object in the designer workspace.
-      int readOnlyObjectGray = this.listLabel.DesignerWorkspace.ReadOnlyObjects.Add(gray);
+      this.listLabel.DesignerWorkspace.ReadOnlyObjects.Add(gray);
       this.listLabel.Design("MsgStandardProtocol", LlProject.List, fileName, false);
     }
 

@@ -214,7 +214,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
             }
             catch (Exception ex1)
             {
-                CyUtil.Logging.Log(sender: null, method: "PsiTherm3D.SectionView.Error.NotCreateSectionView", exception: ex1, loggingType: LoggingType.Info);
+                CyUtil.Logging.Log(sender: null, method: "PsiTherm3D.SectionView.Error.NotCreateSectionView", exception: ex1, logType: LoggingType.Info);
             }
         }
 
@@ -235,14 +235,14 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
                 Vector3 v1 = polygonPoints[1];
                 Vector3 v2 = polygonPoints[2];
 
-                double t; // t is not used
+                double t = 0; // t is not used
 
                 // ax is the unit direction of the cut line from the first to the second point.
                 Vector3 ax = Vector3.Normalize(polygonPoints[1] - polygonPoints[0]); 
 
                 // planePoint_v2 is the foot of the perpendicular from the third point onto the cut
                 // line, so direction is perpendicular to that line.
-                Vector3 planePoint_v2 = Vector3.PlumbPoint(polygonPoints[2], polygonPoints[0], polygonPoints[1], out t);
+                Vector3 planePoint_v2 = Vector3.PlumbPoint(polygonPoints[2], polygonPoints[0], polygonPoints[1], ref t);
                 Vector3 direction = Vector3.Normalize(polygonPoints[2] - planePoint_v2);
 
                 Vector3 az = Vector3.CrossProduct(ax, direction);
@@ -335,7 +335,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
                 }
                 detail3DElement.ViewManChanged(viewManSection, firstcreate: true);
 
-                IView viewForm = Application.CreateView(activeView.Document, viewManSection, actFoil, traversing: false);
+                IView viewForm = Application.CreateView(activeView.Document, viewManSection, actFoil, false);
                 ViewMapGeo viewMap = viewForm.ViewMap as ViewMapGeo;
 
                 PsiTherm3D.ActualizeDetailView(viewForm, viewMap, detail3DElement);
@@ -357,7 +357,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
                 SectionViewElement3D sectionView3DElement = new SectionViewElement3D(document, Foil, sectionProperties, sectionViewProperties);
                 sectionView3DElement.ConstructSolidGeometry();
 
-                int viewFoilIndex = detail3DElement.AddChildElement(sectionView3DElement);
+                int viewFoilIndex = detail3DElement.AddChildElement(sectionView3DElement, false);
 
                 // Topmost element for insert: seems not supported - element is inserted on bottonmost level
                 detail3DElement.Document.Insert(sectionView3DElement, Foil, undoText);
@@ -412,8 +412,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
 
                         properties.Text = sectionView3DElement.GetSectionViewLettering();
 
-                        BText sectionViewText = new BText(viewForm.Document, viewForm, isUserElement: true, insertPoint: ip, properties: properties);
-                        viewForm.Document.InsertExclusively(sectionViewText, viewMap, undoLetter: undoText);
+                        BText sectionViewText = new BText(viewForm.Document, viewForm, true, ip, properties);
+                        viewForm.Document.InsertExclusively(sectionViewText, viewMap, undoText);
                     }
                 }
                 
@@ -431,7 +431,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
             }
             catch (Exception ex1)
             {
-                CyUtil.Logging.Log(sender: null, method: "PsiTherm3D.SectionView.Error.NotCreateSectionView", exception: ex1, loggingType: LoggingType.Info);
+                CyUtil.Logging.Log(sender: null, method: "PsiTherm3D.SectionView.Error.NotCreateSectionView", exception: ex1, logType: LoggingType.Info);
                 return false;
             }
             finally

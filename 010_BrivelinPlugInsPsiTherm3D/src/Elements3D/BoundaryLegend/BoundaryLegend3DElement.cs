@@ -171,7 +171,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
 
         public override void GetObjectData(SerializationInfo info, StreamingContext context)
         {
-            ((AECElement)this).ObjectVersion = 1;
+            this.ObjectVersion = 1;
             base.GetObjectData(info, context);
         }
 
