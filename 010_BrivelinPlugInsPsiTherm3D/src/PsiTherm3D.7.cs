@@ -15,6 +15,16 @@ using Brivelin.PlugIns.PsiTherm3D.Mesh;
 namespace Brivelin.PlugIns.PsiTherm3D
 {
     /// <summary>
+    /// The drawing mode the hydroph (section) setup gives its detail: the mesh representation.
+    /// PsiDetail3DProperties.SetDrawingElementsModus takes the modes 0 to 4 only, so the detail
+    /// keeps the mode of its properties.
+    /// </summary>
+    internal static class PsiDetail3DElement3DModus
+    {
+        internal const int HYDROPH = (int)Elements3D.eDrawingElementRepresentationMode.mesh;
+    }
+
+    /// <summary>
     /// The plug-in's members its tools and forms call: the guides of the detail for the 3D tools, the licence level
     /// and the plug-in's texts.
     /// </summary>

@@ -35,6 +35,8 @@ namespace Brivelin.PlugIns.PsiTherm3D
         private string _sernum { get { return productSerialNumber; } set { productSerialNumber = value; } }
         /// <summary>The tool group was activated for the current document.</summary>
         private bool bw;
+        /// <summary>Read only by FechUIdlg_It_onComplete, which nothing calls; no step fills it.</summary>
+        private readonly List<object> bx = new List<object>();
         /// <summary>Demo time.</summary>
         private int tm;
         /// <summary>The licence data string was found and read once this session (LicensingCheck).</summary>

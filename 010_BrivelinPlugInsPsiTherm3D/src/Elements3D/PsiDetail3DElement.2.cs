@@ -132,6 +132,18 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 			this.Document.ViewManInsert(this, false);
 		}
 
+		/// <summary>The detail's 3D view (the plug-in's detail view manager), else the active view.</summary>
+		public IView GetViewContainer()
+		{
+			foreach (object obj in this.Document.Views)
+			{
+				IView view = obj as IView;
+				if (view != null && view.ViewMap != null && view.ViewMap.ViewMan.ViewManKey == PsiTherm3D.VIEMAN_PSIDETAIL3D_GUID)
+					return view;
+			}
+			return Brivelin.CyCore.Application.ActiveView;
+		}
+
 		/// <summary>A changed detail: its geometry made again on request, the views updated.</summary>
 		public void SetModified(bool withSolidGeometry)
 		{
