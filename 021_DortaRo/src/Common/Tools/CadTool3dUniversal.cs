@@ -119,8 +119,11 @@ namespace DortaRo.Common.Tools
 
     public override void CreateElementEdgeBuffer()
     {
-      ViewMap3D viewMap = this.CurrentViewMap as ViewMap3D;
-      this.FireOnAddGuides(this.undoText, viewMap == null ? Application.ActiveView : viewMap.View, viewMap, this.foil);
+      if (this.OnAddGuides != null)
+      {
+        ViewMap3D viewMap = this.CurrentViewMap as ViewMap3D;
+        this.FireOnAddGuides(this.undoText, viewMap == null ? Application.ActiveView : viewMap.View, viewMap, this.foil);
+      }
       base.CreateElementEdgeBuffer();
     }
 
