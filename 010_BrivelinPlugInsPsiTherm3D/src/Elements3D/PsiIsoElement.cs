@@ -385,7 +385,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 
         /// <summary>
         /// Adds one temperature label at the given node. The label is rotated along the chord
-        /// direction after AnpassePunkt has adjusted it, and centered on the node.
+        /// direction after Vector2Sorter.SortPair has ordered it, and centered on the node.
         /// </summary>
         private void InsertLetteringText(PlotElementList elementList,
             ViewMan2D viewMan, PlotIsoThermPoly poly, PsiDetail3DProperties props, HeatNode node,
@@ -419,7 +419,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
             Vector2 v11 = new Vector2(node.X, node.Y);
             Vector2 v22 = v11 + w;
 
-            bool b = V2DPsiTherm3D.AnpassePunkt(ref v11, ref v22);
+            bool b = A.Vector2Sorter.SortPair(ref v11, ref v22);
             Vector2 dir = v22 - v11;
 
             var v = new Vector3(w);

@@ -8,6 +8,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
     {
         public int GlobalIndex;
         public int LowestIndex;
+        /// <summary>The indexes of the nodes joined to this one by an element edge.</summary>
+        public System.Collections.Generic.List<int> NeighbourIndexes = new System.Collections.Generic.List<int>();
 
         public IndexNode(int globalIndex, int lowestIndex)
         {

@@ -18,6 +18,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         /// <summary>The super element that made the node.</summary>
         public object parentObject;
         public IndexNode Inds;
+        /// <summary>A node that merging with near nodes leaves in place.</summary>
+        public bool IsFix;
 
         public MeshNode(double x, double y, double z, byte type)
         {

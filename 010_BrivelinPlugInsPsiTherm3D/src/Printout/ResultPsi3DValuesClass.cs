@@ -225,5 +225,23 @@ namespace Brivelin.PlugIns.PsiTherm3D.Printout {
                 }
             }
         }
+
+        /// <summary>
+        /// Checks the printed results: in a steady state the heat flowing in through the boundaries
+        /// leaves through the others, so the flows of all boundaries sum to about zero. A balance
+        /// off by more than 1 % of the inflow is logged as a warning.
+        /// </summary>
+        internal void CheckResultsForPrintoutStatistics() {
+            double inflow = 0.0;
+            double outflow = 0.0;
+            foreach(Boundary3DItem item in this.boundaryConditionList) {
+                if(item.HeatFlow_q > 0.0)
+                    inflow += item.HeatFlow_q;
+                else
+                    outflow -= item.HeatFlow_q;
+            }
+            if(Math.Abs(inflow - outflow) > 0.01 * Math.Max(inflow, outflow))
+                Logging.Log(this, string.Format("heat flow balance: in {0}, out {1}", inflow, outflow), LoggingType.Warning);
+        }
     }
 }
