@@ -15,8 +15,17 @@ using Brivelin.PlugIns.PsiTherm3D.Mesh;
 namespace Brivelin.PlugIns.PsiTherm3D
 {
     /// <summary>
-    /// The plug-in's members its tools and forms call: the panel refresh after a tool inserted
-    /// something (as 024's T()), the guides of the detail for the 3D tools, the licence level
+    /// The drawing mode the hydroph (section) setup gives its detail: the mesh representation.
+    /// PsiDetail3DProperties.SetDrawingElementsModus takes the modes 0 to 4 only, so the detail
+    /// keeps the mode of its properties.
+    /// </summary>
+    internal static class PsiDetail3DElement3DModus
+    {
+        internal const int HYDROPH = (int)Elements3D.eDrawingElementRepresentationMode.mesh;
+    }
+
+    /// <summary>
+    /// The plug-in's members its tools and forms call: the guides of the detail for the 3D tools, the licence level
     /// and the plug-in's texts.
     /// </summary>
     public partial class PsiTherm3D
@@ -87,46 +96,6 @@ namespace Brivelin.PlugIns.PsiTherm3D
         #endregion
 
         #region Panel
-        /// <summary>
-        /// The main panel takes the detail of its view again and is shown in the toolbox (the
-        /// buttons follow the detail's settings).
-        /// </summary>
-        internal static void SetPluginContext()
-        {
-            try
-            {
-                if (bu == null || bu.TheViewRef == null)
-                    return;
-                PsiDetail3DElement detail = PsiDetail3DElement.Find(bu.TheViewRef.ViewMap.ViewFoil as BFoil);
-                if (detail == null)
-                    detail = GetActivePsiDetail3DElement();
-                if (detail == null)
-                    return;
-                bu.SetPsiDetailPropertiesReference(detail.DetailProps, bu.TheViewRef);
-                Application.MDIParent.ActivateToolboxItem(bu);
-            }
-            catch (Exception ex)
-            {
-                Logging.Log(null, ex.StackTrace, LoggingType.Error);
-            }
-        }
-
-        /// <summary>After a tool inserted an element: the panel shows the detail's lists again.</summary>
-        internal static void UpdateList3D()
-        {
-            SetPluginContext();
-        }
-
-        internal static void Update()
-        {
-            SetPluginContext();
-        }
-
-        internal static void SetWorkingLayer()
-        {
-            SetPluginContext();
-        }
-
         /// <summary>The active detail is shown again in its views (a new legend or plot element).</summary>
         internal static void InvalidatePostprocessing()
         {
@@ -145,14 +114,42 @@ namespace Brivelin.PlugIns.PsiTherm3D
             doc.SelectObject(foil.BaseObjectList[foil.BaseObjectList.Count - 1] as BaseObject, true);
         }
 
-        /// <summary>A new view of the detail shows what the detail's settings say.</summary>
+        /// <summary>
+        /// A new view of the detail gets the detail's plot elements and shows what the detail's
+        /// settings say.
+        /// </summary>
         internal static void ActualizeDetailView(IView view, ViewMapGeo viewMap, PsiDetail3DElement detail)
         {
             if (view == null || detail == null)
                 return;
+            CreatePlot2DElements(view, viewMap, detail, true);
             PsiDetail3DElement.UpdateDrawing(view, detail.DetailProps);
         }
         #endregion
+
+        /// <summary>
+        /// A new project's thermal foil gets its detail (with the detail's collision element) when
+        /// it has none yet.
+        /// </summary>
+        private static void IncludeMandatoryElementsOfPsiDetailFoil(string name, IView view, ViewMap3D viewMap, BFoil foil)
+        {
+            if (foil == null || PsiDetail3DElement.Find(foil) != null)
+                return;
+            PsiDetail3DProperties props = Application.BaseProps.FindBaseProperties(typeof(PsiDetail3DElement), 0,
+                typeof(PsiDetail3DProperties)) as PsiDetail3DProperties;
+            if (props == null)
+                props = new PsiDetail3DProperties();
+            PsiDetail3DElement detail = new PsiDetail3DElement(view.Document, props);
+            detail.ConstructSolidGeometry();
+            view.Document.Insert(detail, foil);
+            PsiCollisionProperties prc = Application.BaseProps.FindBaseProperties(typeof(PsiCollisionElement), 0,
+                typeof(PsiCollisionProperties)) as PsiCollisionProperties;
+            if (prc == null)
+                prc = new PsiCollisionProperties(typeof(PsiCollisionElement), 0);
+            PsiCollisionElement collision = new PsiCollisionElement(view.Document, prc);
+            detail.AddChildElement(collision, false);
+            view.Document.Insert(collision, foil);
+        }
 
         #region Guides
         /// <summary>

@@ -132,6 +132,18 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 			this.Document.ViewManInsert(this, false);
 		}
 
+		/// <summary>The detail's 3D view (the plug-in's detail view manager), else the active view.</summary>
+		public IView GetViewContainer()
+		{
+			foreach (object obj in this.Document.Views)
+			{
+				IView view = obj as IView;
+				if (view != null && view.ViewMap != null && view.ViewMap.ViewMan.ViewManKey == PsiTherm3D.VIEMAN_PSIDETAIL3D_GUID)
+					return view;
+			}
+			return Brivelin.CyCore.Application.ActiveView;
+		}
+
 		/// <summary>A changed detail: its geometry made again on request, the views updated.</summary>
 		public void SetModified(bool withSolidGeometry)
 		{
@@ -248,6 +260,29 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 			return plot;
 		}
 
+		/// <summary>
+		/// The tool tip of the detail's elements in a 2D view with a temperature plot: the place
+		/// under the cursor and the temperature of the plot's nearest node (as 024's detail has
+		/// it); null elsewhere.
+		/// </summary>
+		public ObjectToolTipInfo GetSuperElementToolTipInfo(System.Drawing.Point point, ViewMapGeo viewMap)
+		{
+			ViewMap2D viewMap2D = viewMap as ViewMap2D;
+			if (viewMap2D == null)
+				return null;
+			Plot2DElement plot = Plot2DElement.GetPlotData2DFromFoil(viewMap2D.ViewFoil);
+			PlotElementList femPlot = plot == null ? null : plot.OwnPlotForViewManager(viewMap2D.ViewMan2D);
+			if (femPlot == null)
+				return null;
+			Vector2 vector = viewMap2D.DCtoViewManC(point);
+			HeatNode heatNode = femPlot.FindNearestNode(vector.x, vector.y, 0.1);
+			if (heatNode == null)
+				return null;
+			ObjectToolTipInfo info = new ObjectToolTipInfo();
+			info.ToolTipText = string.Format("{0:F3} / {1:F3}: {2:F2} °C", vector.x, vector.y, heatNode.temperature);
+			return info;
+		}
+
 		/// <summary>The convex hull of the points, counter-clockwise (monotone chain); fewer than three give none.</summary>
 		private static List<HeatNode> ConvexHull(List<HeatNode> points)
 		{
@@ -273,6 +308,61 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 		private static double Cross(HeatNode o, HeatNode a, HeatNode b)
 		{
 			return (a.X - o.X) * (b.Y - o.Y) - (a.Y - o.Y) * (b.X - o.X);
+		}
+
+		/// <summary>
+		/// The detail's point value from its stored chi lists: L3D (heat flow from inside per
+		/// kelvin) less the sums U*A*F and psi*l*F. False while the calculation gives no L3D.
+		/// </summary>
+		public bool CalculatePsiValueFromChi()
+		{
+			PsiDetail3DProperties props = this.DetailProps;
+			resultsPsiCalc.SumUxAxF = props.ChiUValueList.Sum;
+			resultsPsiCalc.SumPSIxLxF = props.ChiPsiValueList.Sum;
+			double l3D = resultsPsiCalc.L3D;
+			if (l3D == -999)
+				return false;
+			resultsPsiCalc.ChiValue = l3D - resultsPsiCalc.SumUxAxF - resultsPsiCalc.SumPSIxLxF;
+			return true;
+		}
+
+		/// <summary>The edges of the box around the detail's super elements (guides of the 3D tools).</summary>
+		public Line3List GridLines
+		{
+			get
+			{
+				Line3List lines = new Line3List();
+				BBox3 box = GetBBox(null, false);
+				if (box.min.GetDistanceTo(box.max) < 1E-09)
+					return lines;
+				double[] xs = { box.min.x, box.max.x }, ys = { box.min.y, box.max.y }, zs = { box.min.z, box.max.z };
+				foreach (double y in ys)
+					foreach (double z in zs)
+						lines.Add(new Line3(xs[0], y, z, xs[1], y, z));
+				foreach (double x in xs)
+					foreach (double z in zs)
+						lines.Add(new Line3(x, ys[0], z, x, ys[1], z));
+				foreach (double x in xs)
+					foreach (double y in ys)
+						lines.Add(new Line3(x, y, zs[0], x, y, zs[1]));
+				return lines;
+			}
+		}
+
+		/// <summary>The coordinate axes through the origin, over the box around the detail (guides of the 3D tools).</summary>
+		public Line3List AxisLines
+		{
+			get
+			{
+				Line3List lines = new Line3List();
+				BBox3 box = GetBBox(null, false);
+				if (box.min.GetDistanceTo(box.max) < 1E-09)
+					return lines;
+				lines.Add(new Line3(box.min.x, 0, 0, box.max.x, 0, 0));
+				lines.Add(new Line3(0, box.min.y, 0, 0, box.max.y, 0));
+				lines.Add(new Line3(0, 0, box.min.z, 0, 0, box.max.z));
+				return lines;
+			}
 		}
 
 		#region Macro elements

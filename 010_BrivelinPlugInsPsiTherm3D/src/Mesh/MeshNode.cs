@@ -18,13 +18,17 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         /// <summary>The super element that made the node.</summary>
         public object parentObject;
         public IndexNode Inds;
-        /// <summary>A node that merging with near nodes leaves in place.</summary>
-        public bool IsFix;
 
         public MeshNode(double x, double y, double z, byte type)
         {
             coord = new Vector3(x, y, z);
             this.type = type;
+        }
+
+        /// <summary>An inner grid node (flag 1): it stays where the grid put it.</summary>
+        public bool IsFix
+        {
+            get { return FlagSet.AnyFlagsSet(type, (byte)1); }
         }
 
         public bool IsOnPlane
