@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Globalization;
 
 using Brivelin.PrilaZo;
 using Brivelin.CyCore;
@@ -12,6 +13,7 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CySolid;
 using Brivelin.PrilaZo.Collections;
 using DraraLio.Fem2DHeat.Plot;
+using DortaRo.Elements.SlabElements;
 
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
@@ -429,6 +431,98 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 			string name = string.IsNullOrEmpty(docFile) ? this.ObjectGuid.ToString() : Path.GetFileNameWithoutExtension(docFile);
 			string folder = working || string.IsNullOrEmpty(docFile) ? Path.GetTempPath() : Path.GetDirectoryName(docFile);
 			return Path.Combine(folder, name + "_" + this.ObjectGuid.ToString("N"));
+		}
+
+		/// <summary>
+		/// The solver's input files of the mesh (nodes, elements, materials: the names the mesh
+		/// generator writes), the boundary file FileOut writes and the result file the mesh reads
+		/// back.
+		/// </summary>
+		public string[] GetResultFromNodalNetwork(bool parabolic)
+		{
+			string postfix = GetMeshFileName(parabolic);
+			return new string[]
+			{
+				postfix.Replace(MESH3DC.ResString[8724], MESH3DC.ResString[28789]),
+				postfix.Replace(MESH3DC.ResString[8724], MESH3DC.ResString[28814]),
+				postfix.Replace(MESH3DC.ResString[8724], MESH3DC.ResString[28845]),
+				psi60OutPath(true),
+				postfix.Replace(MESH3DC.ResString[8724], MESH3DC.ResString[8737])
+			};
+		}
+
+		/// <summary>
+		/// Writes the boundary file of the solver (015's reader: the sections by their table id,
+		/// then the boundary faces of the mesh): an adiabatic section takes no flux, a section
+		/// with a surface resistance its coefficient and temperature, one without a resistance its
+		/// temperature (of the psi or the f calculation). A face of the mesh border that lies on a
+		/// boundary area or slab gets that boundary's first section; other faces stay adiabatic.
+		/// </summary>
+		public bool FileOut(bool parabolic)
+		{
+			if (dataMacroMesh == null)
+				return false;
+			bool fValue = DetailProps.CalcType == ePsiTherm3DTypeOfCalculation.fValue;
+			List<SlabNcBaseElement> boundaries = new List<SlabNcBaseElement>();
+			List<Boundary4108Entry> sections = new List<Boundary4108Entry>();
+			foreach (AECElement child in this.Children)
+			{
+				Boundary4108Entry[] entries = child is BoundaryAreaElement ? ((BoundaryAreaElement)child).GetBoundaryEntries()
+					: child is BoundarySlabElement ? ((BoundarySlabElement)child).GetBoundaryEntries() : null;
+				if (entries == null || entries.Length < 1 || entries[0].id < 1)
+					continue;
+				boundaries.Add((SlabNcBaseElement)child);
+				sections.Add(entries[0]);
+			}
+			int count = 0;
+			foreach (Boundary4108Entry entry in sections)
+				count = Math.Max(count, entry.id);
+			List<string> faces = new List<string>();
+			foreach (MacroBaseEle ele in GetMacroElements())
+			{
+				MacroSolidSurface[] eleFaces = ele.GetFaces();
+				if (eleFaces == null)
+					continue;
+				foreach (MacroSolidSurface face in eleFaces)
+				{
+					if (!dataMacroMesh.IsOnBoundary(face))
+						continue;
+					Vector3 center = new Vector3();
+					foreach (int i in face.indexList)
+						center += dataMacroMesh.coords[i].coord;
+					center /= face.indexList.Length;
+					for (int b = 0; b < boundaries.Count; b++)
+					{
+						if (MacroBaseEle.IsPointOnPolyEx(center, boundaries[b].FacesPolys) == null)
+							continue;
+						string line = (faces.Count + 1).ToString(CultureInfo.InvariantCulture) + " " + sections[b].id.ToString(CultureInfo.InvariantCulture);
+						foreach (int i in face.indexList)
+							line += " " + (i + 1).ToString(CultureInfo.InvariantCulture);
+						faces.Add(line);
+						break;
+					}
+				}
+			}
+			using (StreamWriter sw = new StreamWriter(psi60OutPath(true)))
+			{
+				sw.WriteLine(count.ToString(CultureInfo.InvariantCulture));
+				for (int id = 1; id <= count; id++)
+				{
+					Boundary4108Entry entry = sections.Find(e => e.id == id);
+					double temp = entry == null ? 0 : (fValue ? entry.fTemp : entry.psiTemp);
+					double rs = entry == null ? 0 : (fValue ? entry.fRs : entry.psiRs);
+					if (entry == null || entry.type == BoundaryType.adiabat)
+						sw.WriteLine(string.Format(CultureInfo.InvariantCulture, "{0} 2 0 0", id));
+					else if (rs > 1E-09)
+						sw.WriteLine(string.Format(CultureInfo.InvariantCulture, "{0} 3 {1} {2}", id, 1.0 / rs, temp));
+					else
+						sw.WriteLine(string.Format(CultureInfo.InvariantCulture, "{0} 1 {1} 0", id, temp));
+				}
+				sw.WriteLine(faces.Count.ToString(CultureInfo.InvariantCulture));
+				foreach (string line in faces)
+					sw.WriteLine(line);
+			}
+			return true;
 		}
 
 		/// <summary>Writes the mesh of the detail to its files; false without a mesh.</summary>
