@@ -473,12 +473,12 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 }
                 // The FEM elements are generated before the 2D mesh, and each step must succeed
                 // before the next. A failure in either shows the same "not executed" message.
-                if (!psiDet.GenerateFemElements(true))
+                if (!psiDet.MashFileOut(true))
                 {
                     DialogResult dr = MessageBox.Show(ResourceHelper.GetString("t_femNetNotExecuted"));
                     return;
                 }
-                if (!psiDet.GenerateMesh2D(true))
+                if (!psiDet.FileOut(true))
                 {
                     DialogResult dr = MessageBox.Show(ResourceHelper.GetString("t_femNetNotExecuted"));
                     return;
