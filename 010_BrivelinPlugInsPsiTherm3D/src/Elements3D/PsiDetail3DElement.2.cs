@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Globalization;
 
 using Brivelin.PrilaZo;
 using Brivelin.CyCore;
@@ -12,6 +13,7 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CySolid;
 using Brivelin.PrilaZo.Collections;
 using DraraLio.Fem2DHeat.Plot;
+using DortaRo.Elements.SlabElements;
 
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
@@ -130,6 +132,18 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 		{
 			this.Document.ViewManRemove(this, false);
 			this.Document.ViewManInsert(this, false);
+		}
+
+		/// <summary>The detail's 3D view (the plug-in's detail view manager), else the active view.</summary>
+		public IView GetViewContainer()
+		{
+			foreach (object obj in this.Document.Views)
+			{
+				IView view = obj as IView;
+				if (view != null && view.ViewMap != null && view.ViewMap.ViewMan.ViewManKey == PsiTherm3D.VIEMAN_PSIDETAIL3D_GUID)
+					return view;
+			}
+			return Brivelin.CyCore.Application.ActiveView;
 		}
 
 		/// <summary>A changed detail: its geometry made again on request, the views updated.</summary>
@@ -298,6 +312,61 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 			return (a.X - o.X) * (b.Y - o.Y) - (a.Y - o.Y) * (b.X - o.X);
 		}
 
+		/// <summary>
+		/// The detail's point value from its stored chi lists: L3D (heat flow from inside per
+		/// kelvin) less the sums U*A*F and psi*l*F. False while the calculation gives no L3D.
+		/// </summary>
+		public bool CalculatePsiValueFromChi()
+		{
+			PsiDetail3DProperties props = this.DetailProps;
+			resultsPsiCalc.SumUxAxF = props.ChiUValueList.Sum;
+			resultsPsiCalc.SumPSIxLxF = props.ChiPsiValueList.Sum;
+			double l3D = resultsPsiCalc.L3D;
+			if (l3D == -999)
+				return false;
+			resultsPsiCalc.ChiValue = l3D - resultsPsiCalc.SumUxAxF - resultsPsiCalc.SumPSIxLxF;
+			return true;
+		}
+
+		/// <summary>The edges of the box around the detail's super elements (guides of the 3D tools).</summary>
+		public Line3List GridLines
+		{
+			get
+			{
+				Line3List lines = new Line3List();
+				BBox3 box = GetBBox(null, false);
+				if (box.min.GetDistanceTo(box.max) < 1E-09)
+					return lines;
+				double[] xs = { box.min.x, box.max.x }, ys = { box.min.y, box.max.y }, zs = { box.min.z, box.max.z };
+				foreach (double y in ys)
+					foreach (double z in zs)
+						lines.Add(new Line3(xs[0], y, z, xs[1], y, z));
+				foreach (double x in xs)
+					foreach (double z in zs)
+						lines.Add(new Line3(x, ys[0], z, x, ys[1], z));
+				foreach (double x in xs)
+					foreach (double y in ys)
+						lines.Add(new Line3(x, y, zs[0], x, y, zs[1]));
+				return lines;
+			}
+		}
+
+		/// <summary>The coordinate axes through the origin, over the box around the detail (guides of the 3D tools).</summary>
+		public Line3List AxisLines
+		{
+			get
+			{
+				Line3List lines = new Line3List();
+				BBox3 box = GetBBox(null, false);
+				if (box.min.GetDistanceTo(box.max) < 1E-09)
+					return lines;
+				lines.Add(new Line3(box.min.x, 0, 0, box.max.x, 0, 0));
+				lines.Add(new Line3(0, box.min.y, 0, 0, box.max.y, 0));
+				lines.Add(new Line3(0, 0, box.min.z, 0, 0, box.max.z));
+				return lines;
+			}
+		}
+
 		#region Macro elements
 		/// <summary>The macro elements of the detail's super elements that are no holes.</summary>
 		public List<MacroBaseEle> GetMacroElements()
@@ -362,6 +431,98 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 			string name = string.IsNullOrEmpty(docFile) ? this.ObjectGuid.ToString() : Path.GetFileNameWithoutExtension(docFile);
 			string folder = working || string.IsNullOrEmpty(docFile) ? Path.GetTempPath() : Path.GetDirectoryName(docFile);
 			return Path.Combine(folder, name + "_" + this.ObjectGuid.ToString("N"));
+		}
+
+		/// <summary>
+		/// The solver's input files of the mesh (nodes, elements, materials: the names the mesh
+		/// generator writes), the boundary file FileOut writes and the result file the mesh reads
+		/// back.
+		/// </summary>
+		public string[] GetResultFromNodalNetwork(bool parabolic)
+		{
+			string postfix = GetMeshFileName(parabolic);
+			return new string[]
+			{
+				postfix.Replace(MESH3DC.ResString[8724], MESH3DC.ResString[28789]),
+				postfix.Replace(MESH3DC.ResString[8724], MESH3DC.ResString[28814]),
+				postfix.Replace(MESH3DC.ResString[8724], MESH3DC.ResString[28845]),
+				psi60OutPath(true),
+				postfix.Replace(MESH3DC.ResString[8724], MESH3DC.ResString[8737])
+			};
+		}
+
+		/// <summary>
+		/// Writes the boundary file of the solver (015's reader: the sections by their table id,
+		/// then the boundary faces of the mesh): an adiabatic section takes no flux, a section
+		/// with a surface resistance its coefficient and temperature, one without a resistance its
+		/// temperature (of the psi or the f calculation). A face of the mesh border that lies on a
+		/// boundary area or slab gets that boundary's first section; other faces stay adiabatic.
+		/// </summary>
+		public bool FileOut(bool parabolic)
+		{
+			if (dataMacroMesh == null)
+				return false;
+			bool fValue = DetailProps.CalcType == ePsiTherm3DTypeOfCalculation.fValue;
+			List<SlabNcBaseElement> boundaries = new List<SlabNcBaseElement>();
+			List<Boundary4108Entry> sections = new List<Boundary4108Entry>();
+			foreach (AECElement child in this.Children)
+			{
+				Boundary4108Entry[] entries = child is BoundaryAreaElement ? ((BoundaryAreaElement)child).GetBoundaryEntries()
+					: child is BoundarySlabElement ? ((BoundarySlabElement)child).GetBoundaryEntries() : null;
+				if (entries == null || entries.Length < 1 || entries[0].id < 1)
+					continue;
+				boundaries.Add((SlabNcBaseElement)child);
+				sections.Add(entries[0]);
+			}
+			int count = 0;
+			foreach (Boundary4108Entry entry in sections)
+				count = Math.Max(count, entry.id);
+			List<string> faces = new List<string>();
+			foreach (MacroBaseEle ele in GetMacroElements())
+			{
+				MacroSolidSurface[] eleFaces = ele.GetFaces();
+				if (eleFaces == null)
+					continue;
+				foreach (MacroSolidSurface face in eleFaces)
+				{
+					if (!dataMacroMesh.IsOnBoundary(face))
+						continue;
+					Vector3 center = new Vector3();
+					foreach (int i in face.indexList)
+						center += dataMacroMesh.coords[i].coord;
+					center /= face.indexList.Length;
+					for (int b = 0; b < boundaries.Count; b++)
+					{
+						if (MacroBaseEle.IsPointOnPolyEx(center, boundaries[b].FacesPolys) == null)
+							continue;
+						string line = (faces.Count + 1).ToString(CultureInfo.InvariantCulture) + " " + sections[b].id.ToString(CultureInfo.InvariantCulture);
+						foreach (int i in face.indexList)
+							line += " " + (i + 1).ToString(CultureInfo.InvariantCulture);
+						faces.Add(line);
+						break;
+					}
+				}
+			}
+			using (StreamWriter sw = new StreamWriter(psi60OutPath(true)))
+			{
+				sw.WriteLine(count.ToString(CultureInfo.InvariantCulture));
+				for (int id = 1; id <= count; id++)
+				{
+					Boundary4108Entry entry = sections.Find(e => e.id == id);
+					double temp = entry == null ? 0 : (fValue ? entry.fTemp : entry.psiTemp);
+					double rs = entry == null ? 0 : (fValue ? entry.fRs : entry.psiRs);
+					if (entry == null || entry.type == BoundaryType.adiabat)
+						sw.WriteLine(string.Format(CultureInfo.InvariantCulture, "{0} 2 0 0", id));
+					else if (rs > 1E-09)
+						sw.WriteLine(string.Format(CultureInfo.InvariantCulture, "{0} 3 {1} {2}", id, 1.0 / rs, temp));
+					else
+						sw.WriteLine(string.Format(CultureInfo.InvariantCulture, "{0} 1 {1} 0", id, temp));
+				}
+				sw.WriteLine(faces.Count.ToString(CultureInfo.InvariantCulture));
+				foreach (string line in faces)
+					sw.WriteLine(line);
+			}
+			return true;
 		}
 
 		/// <summary>Writes the mesh of the detail to its files; false without a mesh.</summary>

@@ -357,7 +357,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
                 SectionViewElement3D sectionView3DElement = new SectionViewElement3D(document, Foil, sectionProperties, sectionViewProperties);
                 sectionView3DElement.ConstructSolidGeometry();
 
-                int viewFoilIndex = detail3DElement.AddChildElement(sectionView3DElement);
+                int viewFoilIndex = detail3DElement.AddChildElement(sectionView3DElement, false);
 
                 // Topmost element for insert: seems not supported - element is inserted on bottonmost level
                 detail3DElement.Document.Insert(sectionView3DElement, Foil, undoText);
