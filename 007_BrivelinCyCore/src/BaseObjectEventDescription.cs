@@ -195,7 +195,33 @@ namespace Brivelin.CyCore
 		BaseProps = PropertySetChanged,
 		Destroy = ObjectDeleted,
 		Geometry = GeometryChanged,
-		ObjectTranslated = ObjectMoved
+		ObjectTranslated = ObjectMoved,
+		// names of another version 024's detail uses: same-meaning values, the rest added at the end
+		BaseDataChanged = ObjectChanged,
+		ModObjPropChanged = PropertySetChanged,
+		ScaleTransformed = ObjectResized,
+		RepTransformed = ObjectTransformed,
+		ReferenceAdded = ObjectReferenceAdded,
+		ReferenceRemoved = ObjectReferenceRemoved,
+		BaseObject = BaseObjectChanged,
+		NotSpecified = Undefined,
+		BaseDataChanging = EO_Select + 1,
+		ModObjPropChanging,
+		ModObjPropChangedBalanced,
+		ScaleTransforming,
+		RepTransforming,
+		PropertiesBalanced,
+		CreationStarted,
+		CreationContinued,
+		MovingStarted,
+		MovingContinued,
+		DeletingStarted,
+		ModifyingStarted,
+		DeletingCanceled,
+		DeletingContinued,
+		SelectingStarted,
+		SelectingContinued,
+		AppliedData
 	}
 
 }

@@ -152,7 +152,11 @@ namespace Brivelin.CyCore
       KeepChildrenUnchangedButNotify = Undefined,
       MultipleSelection = Undefined,
       ReferenceElementModfied = Undefined,
-      Selected = Undefined
+      Selected = Undefined,
+      // names of another version 024's detail uses (no bit is free): no bit
+      Hand = Undefined,
+      ModifySelection = Undefined,
+      ViewNavigation = Undefined
    }
  
 }

@@ -37,6 +37,13 @@ namespace Brivelin.PlugIns.PsiTherm
   {
     #region Licensing
 
+    /// <summary>The edition (0 unlicensed, 3 to 5) and module level (-1 none, 4 to 6) aom sets from the dongle.</summary>
+    internal static int ag;
+    internal static int ah = -1;
+
+    /// <summary>The mesh size (elements) from which a detail is not solved: the protocol reports it and the mesh is cut to it.</summary>
+    internal const int LIMIT_WARNING_FOR_VERY_LARGE_SYSTEMS = 1000000;
+
     /// <summary>
     /// Runs its check at most once per process; the br flag is set before any dongle call, so a
     /// check that throws or fails is not retried on later property reads.
@@ -831,7 +838,7 @@ namespace Brivelin.PlugIns.PsiTherm
               }
               if(detail.GetModuleSymbols().Count > 0)
               {
-                detail.YL(null);
+                detail.CalcBoundContour(null);
                 PsiDetailElement.UpdateDrawing(null, detail.PsiProps);
               }
             }

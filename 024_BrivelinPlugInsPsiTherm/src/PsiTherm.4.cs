@@ -317,7 +317,7 @@ namespace Brivelin.PlugIns.PsiTherm
           // enabled again.
           viewMansDisabled = detail.Document.DisableAllViewMans(ViewManEnableToggleFlags.UpdateNamesDict);
 
-          detail.YL();
+          detail.UpdateBoundContur();
           // The clone still holds the references it took from the source; they are removed before
           // insertion, and the loops below rebuild them from the cloned references and skeletons.
           detail.RemoveAllReferences();

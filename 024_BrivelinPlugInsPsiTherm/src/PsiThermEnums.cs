@@ -1,5 +1,17 @@
 namespace Brivelin.PlugIns.PsiTherm
 {
+  /// <summary>The drawing modes of PsiDetailProperties.SetDrawingElementsModus the detail names: 0 shows the calculation region alone (with its mesh).</summary>
+  public enum ePsiThermDrawElementModus
+  {
+    FEM_Mesh = 0,
+  }
+
+  /// <summary>The length GetDescription of a module symbol cuts its text to: the whole text.</summary>
+  public enum SymbolText
+  {
+    fullWithUnits = int.MaxValue,
+  }
+
   public enum BoundaryType
   {
     inside = 0,

@@ -16,6 +16,8 @@ namespace Brivelin.CyGUI.Drawing
         // name of another version 006 uses
         NoFill = Empty,
         // names of another version 010 uses
-        SOLID = Solid
+        SOLID = Solid,
+        // name of another version 024 uses
+        transparent = Empty
 	}
 }

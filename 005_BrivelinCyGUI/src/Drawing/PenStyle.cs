@@ -47,6 +47,8 @@ namespace Brivelin.CyGUI.Drawing
         CustomTemplate =100,
         Solid05ArrowType37,
         // name of another version
-        Dashed = Dash
+        Dashed = Dash,
+        // name of another version 024 uses
+        dot = Dot
 	}
 }

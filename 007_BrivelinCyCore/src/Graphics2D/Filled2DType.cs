@@ -14,6 +14,8 @@ namespace Brivelin.CyCore.Graphics2D
 		// names of another version 010 uses
 		Polygon = Poly,
 		RECTANGLE = Rect,
-		Rectangle = Rect
+		Rectangle = Rect,
+		// name of another version 024's detail uses for its filled zones
+		fill = Poly
 	}
 }

@@ -117,7 +117,10 @@ namespace Brivelin.CyCore.V2D
 		LockMove = None,
 		NONE = None,
 		OrphanObj = None,
-		Parent = None
+		Parent = None,
+		// names of another version 024's detail uses (no bit is free for them): no bit
+		ModifySelection = None,
+		ViewNavigation = None
 	}
 
 }

@@ -80,7 +80,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 			// The plot is created only when neither the flow plot nor the FEM solver exists yet.
 			if (flowPlot == null && femHeat == null)
 			{
-				this.CreateHeatFlowPlot();
+				this.GetFlowPlot();
 			}
 			if (flowPlot != null)
 			{
@@ -587,7 +587,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 		{
 			try
 			{
-				this.Calculate(null, view);
+				this.ExternCalc(view, false);
 			}
 			catch
 			{
@@ -605,7 +605,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 		/// <param name="baseTemperature"></param>
 		internal static void UpdateOldUValueSectionElement(ePsiThermTypeOfCalculation calcType, double alpha, double temperature, ref int boundaryType, ref double value, ref double baseTemperature)
 		{
-			if (System.Math.Abs(alpha) > PsiDetailElement.M)
+			if (System.Math.Abs(alpha) > Brivelin.PlugIns.PsiTherm.Mesh.Mesh2D.mc_eps_lin)
 			{
 				boundaryType = 3;
 				value = 1.0 / alpha;

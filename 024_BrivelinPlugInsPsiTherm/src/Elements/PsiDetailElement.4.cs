@@ -590,7 +590,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
     }
     internal void UpdateBoundContur()
     {
-      this.YL();
+      this.CalcBoundContour(null);
     }
 
     internal IFvmHeat2D CreateFvmHeat2D()

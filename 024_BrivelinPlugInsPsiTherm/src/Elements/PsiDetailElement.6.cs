@@ -288,7 +288,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
             // bounding-box side to its module. No psi value is written in this mode.
             if (PsiProps.Modus == ePsiThermModus.psiTherm_Module)
             {
-                PsiModuleElement pe = FindModuleElement();
+                PsiModuleElement pe = GetModuleElement();
                 if (pe != null)
                 {
                     pe.BoundContur = BoundContur;
@@ -297,7 +297,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                     {
                         // When the module has no properties yet, new ones are created and attached
                         // so that the values below are stored.
-                        props = new PsiModuleProperties(typeof (PsiModuleElement), ePsiThermModus.psiTherm_Module);
+                        props = new PsiModuleProperties(typeof (PsiModuleElement), (int) ePsiThermModus.psiTherm_Module);
                         pe.Properties.Add(props);
                     }
 
@@ -316,7 +316,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
 
 
             // Create moduleSymbols
-            List<PsiModuleSymbol> moduleSymbols = SearchPsiModuleSymbols(Foil.BaseObjectList);
+            List<PsiModuleSymbol> moduleSymbols = CollectModuleSymbols(Foil.BaseObjectList);
 
 
             // Number of digits for result
@@ -651,7 +651,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                         currentHeatFlow += Math.Abs(entry.q);
 
                     if (entry.typ == (int) BoundaryType.outside ||
-                        (entry.rs < L && entry.typ == (int) BoundaryType.insideFree))
+                        (entry.rs < Mesh2D.mc_eps_lin && entry.typ == (int) BoundaryType.insideFree))
                         hasTemperatureBoundary = true;
                 }
             }
@@ -830,11 +830,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                     if (description == TF.L(32123))
 
                     {
-                        LV mesh = args.sender as LV;
+                        Mesh2D mesh = args.sender as Mesh2D;
                         // When the node count exceeds the limit, the FEM mesh is switched on for
                         // drawing, and the event is rewritten so that the sender receives the
                         // limit message and value.
-                        if ((ulong) mesh.hy.Count > PsiTherm.L - 1)
+                        if ((ulong) mesh.Elements.Count > PsiTherm.LIMIT_WARNING_FOR_VERY_LARGE_SYSTEMS - 1)
                         {
                             protoForm.Writeln(""); // Leerzeile
                             protoForm.Writeln(TF.L(60558));
@@ -842,7 +842,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                             protoForm.ResWrLn(TF.L(60710), TF.L(16795));
                             protoForm.Writeln(""); // Leerzeile
                             protoForm.Writeln(TF.L(60558));
-                            protoForm.Writeln(string.Format(ResourceHelper.GetString(TF.L(17812)), (int) PsiTherm.L));
+                            protoForm.Writeln(string.Format(ResourceHelper.GetString(TF.L(17812)), (int) PsiTherm.LIMIT_WARNING_FOR_VERY_LARGE_SYSTEMS));
                             protoForm.Writeln(string.Format(ResourceHelper.GetString(TF.L(17837))));
                             protoForm.Writeln(""); // Leerzeile
                             protoForm.Writeln(TF.L(60558));
@@ -852,7 +852,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                             PsiProps.DrawFEMElements = true;
 
                             args.description = TF.L(32176);
-                            args.data = (int) PsiTherm.L;
+                            args.data = (int) PsiTherm.LIMIT_WARNING_FOR_VERY_LARGE_SYSTEMS;
                         }
                         else
                         {

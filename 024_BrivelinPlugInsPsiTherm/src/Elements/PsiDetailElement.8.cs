@@ -1,7 +1,9 @@
 using System;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyMath;
+using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
+using Brivelin.CyCore;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements
 {
@@ -84,6 +86,67 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             BaseObjectCollList sections = new BaseObjectCollList();
             SplitObjectsWithUValues(this.Foil.BaseObjectList, areas, bounds, sections);
             return sections;
+        }
+
+        /// <summary>
+        /// The detail's outline (BoundContur), built as the FEM input builds it: the union of its
+        /// zones that are no holes.
+        /// </summary>
+        internal void CalcBoundContour(IView view)
+        {
+            this.PrepareFemInput(this.mesh2D, view);
+        }
+
+        /// <summary>This detail when it holds a reference to the element (AddReferenceToSuperelement), else null.</summary>
+        private PsiDetailElement FindElement(object element)
+        {
+            BaseObject obj = element as BaseObject;
+            return obj != null && this.HasReferenceTo(obj) ? this : null;
+        }
+
+        /// <summary>The first edge the point lies on (within 1E-05), else null.</summary>
+        private Line2 FindEdgeAtPoint(Line2List edges, Vector2 point)
+        {
+            foreach (Line2 edge in edges)
+            {
+                if (point.OnLineSegment(edge.p1, edge.p2, 1E-05))
+                {
+                    return edge;
+                }
+            }
+            return null;
+        }
+
+        /// <summary>
+        /// Takes out of the list the zones that repeat an earlier one: the same type with the same
+        /// box and area.
+        /// </summary>
+        private void DeleteDoubledElements(BaseObjectCollList elements)
+        {
+            BaseObjectCollList doubled = new BaseObjectCollList();
+            for (int i = 0; i < elements.Count; i++)
+            {
+                ISuperElement zone = elements[i] as ISuperElement;
+                for (int j = 0; zone != null && j < i; j++)
+                {
+                    ISuperElement other = elements[j] as ISuperElement;
+                    if (other != null && other.GetType() == zone.GetType() && !doubled.Contains(elements[j]))
+                    {
+                        BBox2 a = zone.GetBBox2D();
+                        BBox2 b = other.GetBBox2D();
+                        if (a != null && b != null && a.min.GetDistanceTo(b.min) < 1e-06 && a.max.GetDistanceTo(b.max) < 1e-06
+                            && Math.Abs(zone.BoundPolys.Area - other.BoundPolys.Area) < 1e-08)
+                        {
+                            doubled.Add(elements[i]);
+                            break;
+                        }
+                    }
+                }
+            }
+            foreach (BaseObject obj in doubled)
+            {
+                elements.Remove(obj);
+            }
         }
     }
 }

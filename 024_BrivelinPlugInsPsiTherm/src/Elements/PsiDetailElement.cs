@@ -326,7 +326,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 				// areas added just before would not be found.
 				if (isNeedToCalcSuperElementBoundarys)
 				{
-					Rebuild(null);
+					CalcBoundContour(null);
 					isNeedToCalcSuperElementBoundarys = false;
 				}
 				// The poly needs at least two points. With fewer, this throws and the method
@@ -693,7 +693,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 							{
 								return;
 							}
-							Rebuild(null);
+							CalcBoundContour(null);
 							UpdateDrawing(null, PsiProps);
 							return;
 						}
@@ -706,7 +706,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 							{
 								EraseCalculationResults();
 							}
-							Rebuild(null);
+							CalcBoundContour(null);
 							UpdateDrawing(null, PsiProps);
 							return;
 						}
@@ -733,7 +733,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 					if (Equals(FindElement(eventArgs.Sender)) && femPlot != null)
 					{
 						EraseCalculationResults();
-						Rebuild(null);
+						CalcBoundContour(null);
 						UpdateDrawing(null, PsiProps);
 					}
 					break;

@@ -993,7 +993,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
 						lProps = new LineProperties();
 						LineProperties lProps2 = new LineProperties((float)Math.Max(0.1f, lProps.Width), System.Drawing.Color.Gray);
 			
-						PsiDetailElement.YL(this, this.BoundPolys, viewMan, lProps2);
+						PsiDetailElement.Insert2DRepBoundaryCurve(this, this.BoundPolys, viewMan, lProps2);
 
 						// Means the treatment is already done by it's parent
 						return;

@@ -369,7 +369,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
                         else {
                             // Polyreihe zeigen
                             LineProperties l1 = new LineProperties((float)Math.Max(0.1f, lp.Width), System.Drawing.Color.Gray);
-                            PsiDetailElement.YL(this, BoundPolys, viewMan, l1);
+                            PsiDetailElement.Insert2DRepBoundaryCurve(this, BoundPolys, viewMan, l1);
                         }
                     }
                     else {
