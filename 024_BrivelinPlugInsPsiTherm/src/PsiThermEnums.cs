@@ -54,6 +54,8 @@ namespace Brivelin.PlugIns.PsiTherm
   {
     psiTherm = 0,
     psiTherm_Module = 1,
+    // name of another version the detail's calculation reads
+    simple = 2,
   }
 
   public enum eTypeOfClimateData

@@ -23,6 +23,7 @@ using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 using Brivelin.PlugIns.PsiTherm.Forms;
 using Brivelin.PlugIns.PsiTherm.Printout;
 using Brivelin.PlugIns.PsiTherm.Resources;
+using Brivelin.PlugIns.PsiTherm.Mesh;
 using DraraLio;
 using DraraLio.Fem2DHeat;
 using DraraLio.Fem2DHeat.Plot;
@@ -86,10 +87,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 				// the existing mesh, and the calc-region check runs only on first build.
 				if (this.mesh2D == null)
 				{
-                    this.mesh2D = this.CreateNewEmptyMesh();
+                    this.mesh2D = new Mesh2D(this);
 
-					this.mesh2D.Print2 += new Mesh2D.Print2Handler(this.ExternProtocoll);
-                    if (this.PointInCalcRegion(view) == false)
+					this.mesh2D.SendeMeshInfo += new Mesh2D.Mesh2DEventHandler(this.SearchMesh2DEvent);
+                    if (this.BuildOptimizedMesh(view) == false)
                     {
                         string message = ResourceHelper.GetString(TF.L(18703));
                         string caption = ResourceHelper.GetString(TF.L(771));
@@ -100,9 +101,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
                 // This count must be refreshed on every run before the solver is created, because
                 // boundary conditions may have changed since the last calculation.
-                this.countOfDifferentTemperatureBCs = GetCountOfDifferentTemperatureBCs();
+                this.countOfDifferentTemperatureBCs = CountTemperatureGroups();
 
-                if (this.PsiProps.Modus == ePsiThermModes.simple)
+                if (this.PsiProps.Modus == ePsiThermModus.simple)
                 {
                     // In simple mode, reference and real-geometry module calculations always run
                     // without a convergence check or auto-refinement. These user settings are
@@ -135,7 +136,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 {
                     // Systems at or above the size limit skip the solve entirely, but the protocol
                     // strings are still collected and shown.
-                    if (this.mesh2D.Areas.Count < (int)PsiTherm.LIMIT_WARNING_FOR_VERY_LARGE_SYSTEMS) // LIMIT_WARNING_FOR_VERY_LARGE_SYSTEMS
+                    if (this.mesh2D.Modules.Count < (int)PsiTherm.LIMIT_WARNING_FOR_VERY_LARGE_SYSTEMS) // LIMIT_WARNING_FOR_VERY_LARGE_SYSTEMS
                     {
                         bool isHeatFlowConverged;
                         double heatFlowPerMeter;
@@ -152,7 +153,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                         switch (this.PsiProps.CalcType)
                         {
                             case ePsiThermTypeOfCalculation.psiValue: // PsiValue calculation
-                                this.CalcPsiValues();
+                                this.WriteCalcResults();
                                 break;
                             case ePsiThermTypeOfCalculation.fValue: // F-Value calculation
                                 this.CalcFValues();
@@ -241,7 +242,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             try
             {
                 // Konvergenz-Event
-                femHeat.OnCalculate += new DraraLio.MeFemThermEvents.OnCalculateEventHandler(this.ExternOnCalculateChangedHandler);
+                femHeat.OnCalculate += new DraraLio.MeFemThermEvents.OnCalculateEventHandler(this.femCalcEvent);
 
                 // Wärmestromberechnung setup
                 if (femHeat.ExternStep005_Solve() == false)
@@ -265,7 +266,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 // Initialisierung
                 isHeatFlowConverged = true;
                 heatFlowPerMeter = femHeat.HeatFlowPerMeter;
-                EvaluateAreaHeatFlow(isHeatFlowConverged, ref heatFlowPerMeter, this.mesh2D.Areas, femHeat);
+                EvaluateAreaHeatFlow(isHeatFlowConverged, ref heatFlowPerMeter, this.mesh2D.Modules, femHeat);
                 return true;
             }
             catch
@@ -295,13 +296,13 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             }
         }
 
-        private static void EvaluateAreaHeatFlow(bool isHeatFlowConverged, ref double heatFlowPerMeter, List<Area> areas, DraraLio.HeatConduction2D femHeat)
+        private static void EvaluateAreaHeatFlow(bool isHeatFlowConverged, ref double heatFlowPerMeter, List<MV> areas, DraraLio.HeatConduction2D femHeat)
         {
             if (isHeatFlowConverged == false)
             {
                 heatFlowPerMeter = femHeat.HeatFlowPerMeter;
 
-                foreach (Area area in areas)
+                foreach (MV area in areas)
                 {
                     WindowArea windowArea = area.Material as WindowArea;
                     if (windowArea != null)
@@ -321,7 +322,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 double maxConvectionHeatFlow = -1e99;
 
                 // maximalen Konvektionswärmestrom suchen
-                foreach (Area area in areas)
+                foreach (MV area in areas)
                 {
                     double convectionHeatFlow = 0.0;
                     WindowArea windowArea = area.Material as WindowArea;
@@ -339,7 +340,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 // ignored. For example, with a maximum of 50, differences up to 0.5 are dropped.
                 double diffLimit = maxConvectionHeatFlow / 100.0;
 
-                foreach (Area area in areas)
+                foreach (MV area in areas)
                 {
                     double maxHeatFlow = 0.0;
                     foreach (IAreaInterfaceHeatElement interfaceElem in area.InterfaceHeatElements)
@@ -370,11 +371,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             BaseObjectCollList inElements = new BaseObjectCollList();
             Vector2 point2d = new Vector2(x, y);
 
-            foreach (MaterialArea area in this.mesh2D.MaterialAreas)
+            foreach (MV area in this.mesh2D.Modules)
             {
                 bool isPointInside = false;
 
-                foreach (IPoly2Ex poly2Ex in area.LocalMaterialPolylines)
+                foreach (Poly2Ex poly2Ex in area.ip)
                 {
                     foreach (Poly2 element in poly2Ex.Contours)
                     {
@@ -410,7 +411,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 }
                 if (isPointInside == true)
                 {
-                    inElements.Add(area.RealElement);
+                    inElements.Add(area.ir as BaseObject);
                 }
             }
 
@@ -446,16 +447,16 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         {
             Vector2 point2d = new Vector2(x, y);
 
-            foreach (MaterialArea area in this.mesh2D.MaterialAreas)
+            foreach (MV area in this.mesh2D.Modules)
             {
-                ISuperElement superElement = area.RealElement as ISuperElement;
+                ISuperElement superElement = area.ir as ISuperElement;
                 if (superElement != null)
                 {
                     if (superElement.SuperProps.IsWindow4108 == true)
                     {
                         bool isPointInside = false;
 
-                        foreach (IPoly2Ex poly2Ex in area.LocalMaterialPolylines)
+                        foreach (Poly2Ex poly2Ex in area.ip)
                         {
                             foreach (Poly2 poly2 in poly2Ex.Contours)
                             {
@@ -538,22 +539,22 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             List<BoundaryFlowEntry> heatFlowEntriesToDelete = new List<BoundaryFlowEntry>();
 
             // Innenseite Mindest-Flächentemperatur suchen
-            foreach (Node node in this.mesh2D.BoundarySectionList)
+            foreach (NE node in this.mesh2D.Boundaries)
             {
-                BoundaryFlowEntry flowLine = this.GetBoundaryFlow(modulBoundaryFlowEntries, node); // BoundaryFlowEntry
+                BoundaryFlowEntry flowLine = SearchSector(modulBoundaryFlowEntries, node); // BoundaryFlowEntry
                 if (flowLine == null)
                 {
                     continue;
                 }
 
-                BoundaryElement boundaryElement = node.ConnectedElement as BoundaryElement;
+                BoundaryElement boundaryElement = node.gs as BoundaryElement;
                 if (boundaryElement == null)
                 {
                     // Sections attached to heat sources are collected here and removed after the
                     // loop, because the list must not change while it is being iterated. They are
                     // kept out of the thermograph values and the temperature-difference
                     // evaluation.
-                    if (node.ConnectedElement is HeatSourceElement)
+                    if (node.gs is HeatSourceElement)
                     {
                         heatFlowEntriesToDelete.Add(flowLine);
                     }
@@ -590,7 +591,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                     }
                 }
                 
-                boundaryElement.SetLetteringHeatflow(node.Letter, flowLine.q);
+                boundaryElement.SetLetteringHeatflow(node.L, flowLine.q);
             }
 
             // The frame correction applies only to replacement modules whose frame material is not
@@ -621,7 +622,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             }
 
             // Hilfswerte VerlustStrom und WärmeStrom eintragen
-            this.CalcHelpValuesForThermograph(modulBoundaryFlowEntries, this.resultsFValCalc.BoundaryListFValues);
+            SearchSector(modulBoundaryFlowEntries, this.resultsFValCalc.BoundaryListFValues);
 
             // Schreibt die Ergebnisse auf dem Protokollformular
             if (this.protoForm != null)
@@ -629,7 +630,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 bool isConverged = true;
                 double outerMinTemperatur = 0.0;
                 double innerMinTemperatur = 0.0;
-                this.MaxTemperatureDiffGet(modulBoundaryFlowEntries, ref isConverged, ref outerMinTemperatur, ref innerMinTemperatur);
+                SearchSector(modulBoundaryFlowEntries, ref isConverged, ref outerMinTemperatur, ref innerMinTemperatur);
                 double diffMaxMin = innerMinTemperatur - outerMinTemperatur;
 
                 this.resultsFValCalc.MinTemperatureInside = insideMinTemperaturreplacement;
@@ -689,8 +690,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                     this.protoForm.Writeln(string.Format(Strings.strFEMCalc98, this.resultsFValCalc.Value_Tab1));
                 }
 
-                string minFaceTempName = this.GetPointName(femHeat0, insideMinTemperaturreplacement, insideMinTemperaturePointIndexReplacement);
-                string maxFaceTempName = this.GetPointName(femHeat0, outsideMinTemperaturreplacement, outsideMinTemperaturePointIndexReplacement);
+                string minFaceTempName = PrintGlobTempdiff(femHeat0, insideMinTemperaturreplacement, insideMinTemperaturePointIndexReplacement);
+                string maxFaceTempName = PrintGlobTempdiff(femHeat0, outsideMinTemperaturreplacement, outsideMinTemperaturePointIndexReplacement);
 
                 this.protoForm.Writeln("");
                 this.protoForm.ResWrLn(TF.L(56428), TF.L(16224));
@@ -809,7 +810,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                         double relativeSurface = flowLine.rs;
 
                         // Relative surface values below M are printed as 0.
-                        if (relativeSurface < M)
+                        if (relativeSurface < Mesh2D.mc_eps_lin)
                         {
                             relativeSurface = 0.0;
                         }

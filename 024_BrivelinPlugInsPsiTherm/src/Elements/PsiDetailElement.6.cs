@@ -858,7 +858,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                         {
 
                             protoForm.ResWrLn(TF.L(60749), TF.L(17762),
-                                              (string.Concat(mesh.hy.Count.ToString(), ResourceHelper.GetString(TF.
+                                              (string.Concat(mesh.Elements.Count.ToString(), ResourceHelper.GetString(TF.
                                                                                                                 L(17787)))));
                         }
                     }

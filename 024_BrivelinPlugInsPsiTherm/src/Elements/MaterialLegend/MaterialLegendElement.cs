@@ -14,18 +14,12 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
     using CyCore.Text;
     using CyMath;
     using CyMath.Collections;
-    using CyMath.Geo2D.Boolean;
     using CyMath.Geo3D;
     using CyMath.Geo2D;
-    using CyMath.Extensions;
     using CyGUI.Base;
     using CyCore.V2D;
     using CyGUI.Drawing;
     using CyGUI.Controls;
-    using CyAEC.Calculation;
-    using CyAEC.Construction;
-    using CyAEC.Construction.Collections;
-    using CyAEC.Data;
     using CyAEC.Elements;
     using Brivelin.PrilaZo;
 
