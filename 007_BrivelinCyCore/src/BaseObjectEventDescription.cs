@@ -221,7 +221,15 @@ namespace Brivelin.CyCore
 		DeletingContinued,
 		SelectingStarted,
 		SelectingContinued,
-		AppliedData
+		AppliedData,
+		// further names of another version 024's zones use, added at the end
+		AdoptingChildren,
+		ChangedFoil,
+		DeleteChilds,
+		Insertion,
+		ObjectScale,
+		ObjectTransform,
+		RemovingParent
 	}
 
 }

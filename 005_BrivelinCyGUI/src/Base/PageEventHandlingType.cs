@@ -88,6 +88,18 @@ namespace Brivelin.CyGUI.Base
         OnButtonClickOrScroll,
         SC_BIND,
         UPDATE_DIALOG,
-        Uses
+        Uses,
+        // names of another version 024 uses
+        OnAll = AllPages,
+        PropertyValueChanged = ValueChanged,
+        Apply,
+        ApplyData,
+        ElementProperties,
+        EventHandlerPropertySet,
+        OnBoth,
+        Page,
+        Show,
+        Transfer,
+        Update
 	}
 }

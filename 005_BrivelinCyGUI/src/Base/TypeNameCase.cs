@@ -75,6 +75,22 @@ namespace Brivelin.CyGUI.Base
         Lowercase = LowerCase,
         PluralCased = Plural,
         SingularLower = LowerSingular,
-        SingularUpper = UpperSingular
+        SingularUpper = UpperSingular,
+        // names of another version 024 uses
+        Accusative = oneAccusative,
+        AllPlural = Plural,
+        TypePlural = Plural,
+        OneSingle = Singular,
+        TypeSingular = Singular,
+        Default = Standard,
+        Generic = Standard,
+        UCFirst = UpperFirstCase,
+        Configurable,
+        Element,
+        OneMultiple,
+        Plugin,
+        Remove,
+        TypeSingularMix,
+        Unconfigurable
 	}
 }

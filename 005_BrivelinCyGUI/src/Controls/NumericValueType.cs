@@ -30,6 +30,14 @@ namespace Brivelin.CyGUI.Controls
         Metric = Length,
         Meter = Length,
         Lambda = ThermalConductivity,
-        IndicatorMax
+        IndicatorMax,
+        // names of another version 024 uses
+        Base = Common,
+        LENGTH = Length,
+        Lenght = Length,
+        Metrisch = Length,
+        Width = Length,
+        HeatTransmittanceCoefficient,
+        ReadOnly
 	}
 }

@@ -18,6 +18,10 @@ namespace Brivelin.CyGUI.Drawing
         // names of another version 010 uses
         SOLID = Solid,
         // name of another version 024 uses
-        transparent = Empty
+        transparent = Empty,
+        // names of another version 024 uses
+        None = Empty,
+        XHATCH = Hatch,
+        Quadtree
 	}
 }

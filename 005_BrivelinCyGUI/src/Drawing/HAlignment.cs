@@ -12,6 +12,9 @@ namespace Brivelin.CyGUI.Drawing
         RIGHT = Right,
         LEFT = Left,
         CENTER = Center,
-        HALIGN_CENTER = Center
+        HALIGN_CENTER = Center,
+        // names of another version 024 uses
+        AlignCenter = Center,
+        HCenter = Center
 	}
 }

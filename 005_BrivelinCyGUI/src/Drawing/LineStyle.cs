@@ -18,6 +18,9 @@ namespace Brivelin.CyGUI.Drawing
         CustomeStyle = CustomTemplate,
         // names of another version 010 uses
         NONE = Empty,
-        NoLine = Empty
+        NoLine = Empty,
+        // names of another version 024 uses
+        Invisible = Empty,
+        Thin = Solid
 	}
 }

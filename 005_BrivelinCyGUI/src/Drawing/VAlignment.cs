@@ -10,6 +10,10 @@ namespace Brivelin.CyGUI.Drawing
         Bottom,
         // names of another version 010 uses
         Middle = Center,
-        VALIGN_MIDDLE = Center
+        VALIGN_MIDDLE = Center,
+        // names of another version 024 uses
+        AlignCenter = Center,
+        CENTER = Center,
+        VCenter = Center
 	}
 }

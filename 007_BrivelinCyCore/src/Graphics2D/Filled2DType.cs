@@ -16,6 +16,12 @@ namespace Brivelin.CyCore.Graphics2D
 		RECTANGLE = Rect,
 		Rectangle = Rect,
 		// name of another version 024's detail uses for its filled zones
-		fill = Poly
+		fill = Poly,
+		// names of another version 024 uses
+		Solid = Poly,
+		SolidColor = Poly,
+		SolidFill = Poly,
+		FilledAndStroked = Poly,
+		TYPE2
 	}
 }

@@ -120,7 +120,33 @@ namespace Brivelin.CyCore.V2D
 		Parent = None,
 		// names of another version 024's detail uses (no bit is free for them): no bit
 		ModifySelection = None,
-		ViewNavigation = None
+		ViewNavigation = None,
+		// names of another version 024 uses: same-meaning values; no bit is free for the rest: no bit
+		BlockSelection = BlockSelect,
+		DrawFrame = Frame,
+		EditAwareFlag = Editable,
+		HasTransformation = Transformable,
+		PickAwareFlags = Selectable,
+		Select = Selectable,
+		SnapToPoint = Snapable,
+		Unlimited = Infinite,
+		FullControl = Visible|Selectable|Snapable|Editable,
+		Destroy = None,
+		ElementSpecific = None,
+		HasContextMenu = None,
+		HasNonZeroArea = None,
+		HasObjectLayer = None,
+		IsV2DClosed = None,
+		NoProperties = None,
+		NotPickableInsideByUI = None,
+		OutputFlag = None,
+		PartOfDetail = None,
+		PartOfSectionOrSel = None,
+		Saveable = None,
+		Text = None,
+		UValueSectionElement = None,
+		Undo = None,
+		VectorDraw = None
 	}
 
 }

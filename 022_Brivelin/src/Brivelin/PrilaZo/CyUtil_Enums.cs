@@ -69,7 +69,14 @@ namespace Brivelin.PrilaZo
     Exception = ExceptionCaught,
     Exeption = ExceptionCaught,
     ERROR = Error,
-    eError = Error
+    eError = Error,
+    // names of another version 024 uses
+    DEBUG = Debug,
+    XDebug = Debug,
+    WARNING = Warning,
+    Output = Information,
+    Extended = Information,
+    Production = Information
   }
 
   /// <summary>
