@@ -3821,7 +3821,10 @@ namespace Brivelin.CyCore
             None,
             CreateItem,
             // names of another version 010 uses
-            WithoutUndo = None
+            WithoutUndo = None,
+            // names of another version 024 uses
+            On = CreateItem,
+            OpenEntry = CreateItem
         }
     }
 }

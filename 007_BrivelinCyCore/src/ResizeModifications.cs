@@ -22,8 +22,10 @@ namespace Brivelin.CyCore
       ChangeEnd = 0x20,
       // names of another version 006 uses
       CanMirrorHorizontal = 0x40,
-      CanMirrorVertical = 0x80
-
+      CanMirrorVertical = 0x80,
+      // names of another version 024 uses
+      resize = Resize,
+      Move = 0x100
    }
  
 }

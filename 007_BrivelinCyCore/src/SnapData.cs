@@ -22,7 +22,11 @@ namespace Brivelin.CyCore
 			Intersection,
 			Plane,
 			Quadrant,
-			Tangent
+			Tangent,
+			// names of another version 024 uses
+			ObjectPoint = Point,
+			ObjectLine = Line,
+			MidPointOfLine
 		}
 
 		#region Fields (10) 

@@ -47,7 +47,13 @@ namespace Brivelin.CyCore
       UpdateLayout = UpdateBaseObjectViews,
       EnableLocking = AccumulateUpdates,
       Plot2D = PlanOnly,
-      View2D = PlanOnly
+      View2D = PlanOnly,
+      // names of another version 024 uses
+      UpdateDisplay = Visualize,
+      UpdateNamesDict = UpdateBaseObjectViews,
+      Computing = WaitCursor,
+      applicationLockedByUpdate = AccumulateUpdates,
+      prv = None
    }
 
 }

@@ -28,7 +28,14 @@ namespace Brivelin.CyCore
       UpdateCursor = ReplaceCursor,
       // names of another version 010 uses
       Other = InvalidateView,
-      Repaint = InvalidateView
+      Repaint = InvalidateView,
+      // names of another version 024 uses
+      Cursor = CursorObject,
+      CursorMoved = ReplaceCursor,
+      modifyCursor = ReplaceCursor,
+      RemoveCursor = ClearCursor,
+      Insert = InvalidateView,
+      boundaryChanging = InvalidateView
    }
 
 }

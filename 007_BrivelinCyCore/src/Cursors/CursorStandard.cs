@@ -23,7 +23,14 @@ namespace Brivelin.CyCore.Cursors
             CrossWire,
             RubberLine,
             RubberArrow,
-            Rectangle
+            Rectangle,
+            // names of another version 024 uses
+            Select = CrossWire,
+            MeasureRuler = RubberLine,
+            polyLineToCursor = RubberLine,
+            Polygon = RubberLine,
+            MoveObject = RubberArrow,
+            Paint
         }
 
         protected CursorType cursorType;

@@ -12,6 +12,9 @@ namespace Brivelin.CyCore.Measurement
 		Height1,
 		Height2,
     CumulativeAuto,
-    CumulativeNPoints
+    CumulativeNPoints,
+		// names of another version 024 uses
+		Distance = Single,
+		Length = Single
     }
 }

@@ -19,6 +19,9 @@ namespace Brivelin.CyCore.Settings
 		ToolBarOption1		= 0x0010,
 		// names of another version 010 uses
 		Hidden = invisible,
-		Visible = visible
+		Visible = visible,
+		// names of another version 024 uses
+		Hide = invisible,
+		dropdown = 0x0020
 	}
 }

@@ -60,7 +60,16 @@ namespace Brivelin.CyCore.Tools
          StayOn = Nestable,
          NoExclusion = Nestable,
          TOOL_MODELESS_ANY = Nestable,
-         None = Nestable
+         None = Nestable,
+         // names of another version 024 uses
+         Always = Exclusive,
+         Whole = Exclusive,
+         Standard = Exclusive,
+         singleActive = Exclusive,
+         DisableUI = Exclusive,
+         Off = Nestable,
+         nonExclusive = Nestable,
+         IfPossible = Autoselect
       }
 
       public enum Result
@@ -90,7 +99,23 @@ namespace Brivelin.CyCore.Tools
 			CloseTool = Exit,
 			PointOK = Point,
 			EscapeAndRestart,
-			AcceptAndRestart
+			AcceptAndRestart,
+         // names of another version 024 uses
+         Active = GoOn,
+         Continued = GoOn,
+         Normal = GoOn,
+         normal = GoOn,
+         EVENT_AS_HANDLED = GoOn,
+         Complete = Done,
+         Ok = Done,
+         finished = Done,
+         FiredAction = Done,
+         CancelTool = Abort,
+         Cancelled = Abort,
+         Error = Abort,
+         CleanedUp = Exit,
+         EVENT_NOT_HANDLED,
+         NoData
       }
 
       [Flags]

@@ -37,7 +37,11 @@ namespace Brivelin.CyCore.Tools
             None,
             // names of another version 010 uses
             Polygon = Closed,
-            PolygonOpen = Open
+            PolygonOpen = Open,
+            // names of another version 024 uses
+            polygon = Closed,
+            ClosedPolygon = Closed,
+            OpenPolygon = Open
         }
 
         #endregion

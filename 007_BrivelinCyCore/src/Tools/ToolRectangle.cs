@@ -28,7 +28,15 @@ namespace Brivelin.CyCore.Tools
             // names of another version 010 uses
             THREEPOINT_RECTANGLE = ThreePoints,
             TWOPOINT_RECTANGLE = TwoPoints,
-            Trim
+            Trim,
+            // names of another version 024 uses
+            Rect = TwoPoints,
+            free = TwoPoints,
+            CornerBased = TwoPoints,
+            OutsideRect = TwoPoints,
+            Square,
+            orthogonal,
+            Extrude
         }
 
         #endregion

@@ -52,7 +52,15 @@ namespace Brivelin.CyCore.UndoRedo
 			// names of another version 010 uses
 			MODIFIED = Changed,
 			ObjectModified = Changed,
-			bObjModifiedByCommand = Changed
+			bObjModifiedByCommand = Changed,
+			// names of another version 024 uses
+			BaseObject = Changed,
+			ModifyBaseObject = Changed,
+			GeometryChange = Changed,
+			Element_Undo = Changed,
+			RotateObject = Rotated,
+			ArrayEntry,
+			Default
 		}
 		#endregion //UndoType
 

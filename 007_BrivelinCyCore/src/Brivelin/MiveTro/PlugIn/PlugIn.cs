@@ -245,7 +245,10 @@ namespace Brivelin.CyCore.PlugIn
             CheckButton = 2,
             // names of another version 010 uses
             Tool = PushButton,
-            Standard = PushButton
+            Standard = PushButton,
+            // names of another version 024 uses
+            HOW_TO_TOOL = PushButton,
+            TOOLBAR_NAME
         }
 
         public enum ToolStyle : int
