@@ -572,7 +572,7 @@ namespace Brivelin.PlugIns.PsiTherm
           {
             case ePsiThermModus.psiTherm_Module:
             {
-              PsiModuleElement module = detail.aqm();
+              PsiModuleElement module = detail.GetModuleElement();
               if(module != null)
               {
                 PsiModuleProperties props = module.PsiModuleProperties;

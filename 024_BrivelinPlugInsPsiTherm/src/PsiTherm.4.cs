@@ -248,7 +248,7 @@ namespace Brivelin.PlugIns.PsiTherm
         // Splits the source foil's objects into the references and skeletons lists; only the
         // skeleton count matters here, to decide whether the user is asked about taking skeletons
         // over.
-        Brivelin.PlugIns.PsiTherm.Elements.PsiDetailElement.OL(copyFoil.BaseObjectList, references, skeletons);
+        Brivelin.PlugIns.PsiTherm.Elements.PsiDetailElement.SplitObjects(copyFoil.BaseObjectList, references, skeletons);
         // Skeletons are taken over unless the source contains some and the user answers anything
         // but Yes.
         bool takeSkeletons = true;
@@ -307,7 +307,7 @@ namespace Brivelin.PlugIns.PsiTherm
         // re-linked to the cloned objects and not to those still in the source foil.
         references = new Brivelin.CyCore.Collections.BaseObjectCollList();
         skeletons = new Brivelin.CyCore.Collections.BaseObjectCollList();
-        Brivelin.PlugIns.PsiTherm.Elements.PsiDetailElement.OL(copies, references, skeletons);
+        Brivelin.PlugIns.PsiTherm.Elements.PsiDetailElement.SplitObjects(copies, references, skeletons);
 
         detail = Brivelin.PlugIns.PsiTherm.Elements.PsiDetailElement.Find(copies);
         if (detail != null)

@@ -81,7 +81,7 @@ namespace Brivelin.PlugIns.PsiTherm
                 // runs first to fill them.
                 if (detail.PsiProps.Modus == ePsiThermModus.psiTherm_Module)
                 {
-                    PsiModuleElement ele = detail.aqm();
+                    PsiModuleElement ele = detail.GetModuleElement();
 
                     if (ele != null)
                     {
@@ -279,7 +279,7 @@ namespace Brivelin.PlugIns.PsiTherm
                 // flow exceeds 0.001. An f-value result needs only the heat flow. Psi results are
                 // checked first when both exist.
                 if (detail.ResultsPsiCalc != null)
-                    return (detail.aqu().Count > 0) ? (detail.ResultsPsiCalc.TotalHeatFlowBase > .001): (false);
+                    return (detail.GetUlist().Count > 0) ? (detail.ResultsPsiCalc.TotalHeatFlowBase > .001): (false);
                 else if (detail.ResultsFValCalc != null)
                     return (detail.ResultsFValCalc.TotalHeatFlowBase > .001);
                 return false;

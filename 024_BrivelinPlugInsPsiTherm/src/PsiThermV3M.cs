@@ -505,7 +505,7 @@ namespace Brivelin.PlugIns.PsiTherm
                                     // In module mode the first module element takes its name and
                                     // description from the detail, but only where they are still
                                     // empty. Values already entered are kept.
-                                    PsiModuleElement MyMPsiDetail = MyActivePsiDetail.FindFirstPsiModuleElement();
+                                    PsiModuleElement MyMPsiDetail = MyActivePsiDetail.GetModuleElement();
 
                                     if (MyMPsiDetail != null)
                                     {

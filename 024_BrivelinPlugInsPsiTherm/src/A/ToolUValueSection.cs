@@ -307,7 +307,7 @@ namespace A
 
 
 			//Lettering bestimmen
-			BaseObjectCollList wuerfelElements = PsiDetailElement.Find(this.StartViewMap.ViewFoil.BaseObjectList).aqu();
+			BaseObjectCollList wuerfelElements = PsiDetailElement.Find(this.StartViewMap.ViewFoil.BaseObjectList).GetUlist();
 			uValElement.UValProps.IsFreeUValue = false;
 			// The next letter follows the existing elements' count: with 3 elements, the new one
 			// gets number 4.
@@ -587,7 +587,7 @@ namespace A
 				PsiDetailElement.UpdateDrawing(this.startViewMap.View, psiDetailElement.PsiProps);
 			}
 
-			BaseObjectCollList wuerfelElements = psiDetailElement.aqu();
+			BaseObjectCollList wuerfelElements = psiDetailElement.GetUlist();
 			tool.UValProps.SetLettering2(wuerfelElements.Count + 1);
 
 

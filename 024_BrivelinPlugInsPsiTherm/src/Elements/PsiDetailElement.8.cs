@@ -15,7 +15,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         /// (kind 3, value1 the conductance 1/Rs, value2 the air temperature). The data set names
         /// which values (psi or f) are meant; calcType picks nothing more.
         /// </summary>
-        private void CalculateSurfaceResistance(ePsiThermTypeOfCalculation calcType, double rs, double temperature, ref int type, ref double value1, ref double value2)
+        internal void CalculateSurfaceResistance(ePsiThermTypeOfCalculation calcType, double rs, double temperature, ref int type, ref double value1, ref double value2)
         {
             if (Math.Abs(rs) < 1e-08)
             {
@@ -146,6 +146,16 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             foreach (BaseObject obj in doubled)
             {
                 elements.Remove(obj);
+            }
+        }
+
+        /// <summary>Makes this detail the parent of a zone (ISuperElement.ParentObj).</summary>
+        internal void SetParentObj(BaseObject obj)
+        {
+            ISuperElement zone = obj as ISuperElement;
+            if (zone != null)
+            {
+                zone.ParentObj = this;
             }
         }
     }

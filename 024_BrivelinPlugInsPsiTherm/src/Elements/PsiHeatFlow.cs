@@ -856,7 +856,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                     {
                         // The next label must lie past the anchor's position plus a gap of 0.75
                         // text heights; with a height of 2 the gap is 1.5.
-                        double posTextPix = PsiDetailElement.CalcHorizontalTextPosition(anchorPos, endNodePos, lastNodePos) + 
+                        double posTextPix = PsiDetailElement.GetProjectionParameter(anchorPos, endNodePos, lastNodePos) + 
                             0.75 * detailProps.DrawIsoLetteringHeight;
 
                         double posPix = detailProps.DrawIsoStepDistance;
@@ -864,7 +864,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                         for (int i = minNode + 1; i < isoPoly.nodes.Count; i++)
                         {
                             DraraLio.Fem2DHeat.Plot.HeatNode textNode = isoPoly.nodes[i];
-                            double posTextNodePix = PsiDetailElement.CalcHorizontalTextPosition(new Vector2(textNode.X, textNode.Y), endNodePos, lastNodePos) * segmentLen;
+                            double posTextNodePix = PsiDetailElement.GetProjectionParameter(new Vector2(textNode.X, textNode.Y), endNodePos, lastNodePos) * segmentLen;
 
                             // A node is labelled only beyond the current limit, and the limit then
                             // moves to that node plus the same gap.
@@ -893,7 +893,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
                     if (segmentLen > 0.0001)
                     {
-                        double posTextPix = PsiDetailElement.CalcHorizontalTextPosition(anchorPos, endNodePos, lastNodePos) +
+                        double posTextPix = PsiDetailElement.GetProjectionParameter(anchorPos, endNodePos, lastNodePos) +
                             0.75 * detailProps.DrawIsoLetteringHeight;
 
                         double posPix = detailProps.DrawIsoStepDistance;
@@ -901,7 +901,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                         for (int i = minNode - 1; i >= 0; i--)
                         {
                             DraraLio.Fem2DHeat.Plot.HeatNode textNode = isoPoly.nodes[i];
-                            double posTextNodePix = PsiDetailElement.CalcHorizontalTextPosition(new Vector2(textNode.X, textNode.Y), endNodePos, lastNodePos) * segmentLen;
+                            double posTextNodePix = PsiDetailElement.GetProjectionParameter(new Vector2(textNode.X, textNode.Y), endNodePos, lastNodePos) * segmentLen;
 
                             if (posTextNodePix > posTextPix)
                             {

@@ -270,7 +270,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 										double scale = 0.00125 * viewMan.Scale;
 
 										LineProperties lineProps = new LineProperties();
-										Color orange = parent.Get_MinimumSymbol_Color();
+										Color orange = parent.GetFRsiColor();
 										lineProps.LineColor = orange;
 										lineProps.Width = 0.18f;
 										Vector2 Parent_PosOfMinTempInside = parent.PosOfMinTempInside;
@@ -384,13 +384,13 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 						// Labels are spaced by projecting the nodes onto the first-to-last chord;
 						// the next label needs a projection beyond the last label plus 0.6 text
 						// heights, e.g. with height 0.5 at least 0.3 further along.
-						double curStep = PsiDetailElement.GetProjectionScaled(point0, pointHat, p1) + (0.6 * myProperties.DrawIsoLetteringHeight);
+						double curStep = PsiDetailElement.GetProjectionParameter(point0, pointHat, p1) + (0.6 * myProperties.DrawIsoLetteringHeight);
 						double curLength = myProperties.DrawIsoStepDistance;
 						for (int idx = position + 1; idx < isoPoly.nodes.Count; idx++)
 						{
 							HeatNode curNode = isoPoly.nodes[idx];
 							Vector2 p2 = new Vector2(curNode.X, curNode.Y);
-							double curProt = PsiDetailElement.GetProjectionScaled(p2, pointHat, p1) * length;
+							double curProt = PsiDetailElement.GetProjectionParameter(p2, pointHat, p1) * length;
 							if (curProt > curStep)
 							{
 								if (!IsOverlapping(myProperties, alreadyDrawnNodes, curNode))
@@ -415,13 +415,13 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 					double length = new Line2(pointHat, p1).Length;
 					if (length > 0.0001)
 					{
-						double curStep = PsiDetailElement.GetProjectionScaled(point0, pointHat, p1) + (0.6 * myProperties.DrawIsoLetteringHeight);
+						double curStep = PsiDetailElement.GetProjectionParameter(point0, pointHat, p1) + (0.6 * myProperties.DrawIsoLetteringHeight);
 						double curLength = myProperties.DrawIsoStepDistance;
 						for (int idx = position - 1; idx >= 0; idx--)
 						{
 							HeatNode curNode = isoPoly.nodes[idx];
 							Vector2 p2 = new Vector2(curNode.X, curNode.Y);
-							double curProt = PsiDetailElement.GetProjectionScaled(p2, pointHat, p1) * length;
+							double curProt = PsiDetailElement.GetProjectionParameter(p2, pointHat, p1) * length;
 							if (curProt > curStep)
 							{
 								DrawIsotherme_DrawDottedText(mainPlot, viewMan2D, isoPoly, myProperties, curNode,

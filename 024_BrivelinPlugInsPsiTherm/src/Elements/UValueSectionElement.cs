@@ -482,7 +482,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             {
                 BaseObjectCollList materialObjectList = new BaseObjectCollList();
                 BaseObjectCollList boundaryObjectList = new BaseObjectCollList();
-                PsiDetailElement.DoWithFoilObjects(foilObjects, materialObjectList, boundaryObjectList);
+                PsiDetailElement.SplitObjects(foilObjects, materialObjectList, boundaryObjectList);
 
                 // The ray runs from the start point to the end point, so distances along it are
                 // measured from the start point.

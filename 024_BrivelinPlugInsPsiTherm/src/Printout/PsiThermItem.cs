@@ -503,7 +503,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                 #region ModuleList
 
                 this.ModuleList.Clear();
-                System.Collections.Generic.List<PsiModuleSymbol> psiModuleSymbolList = orgelement.GetAllModules();
+                System.Collections.Generic.List<PsiModuleSymbol> psiModuleSymbolList = orgelement.GetModuleSymbols();
 
                 // Module numbers start at 1 in GetAllModules order. Attachments are numbered too.
                 int counter = 1;
@@ -777,7 +777,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                 Brivelin.CyCore.Collections.BaseObjectCollList tmpBoundarys = new Brivelin.CyCore.Collections.BaseObjectCollList();
                 // Splits the foil objects into elements and boundaries. Every entry of tmpElements
                 // is cast to ISuperElement in the material loops.
-                PsiDetailElement.FilterIntoElementsAndBoundarys(orgelement.Foil.BaseObjectList, tmpElements, tmpBoundarys);
+                PsiDetailElement.SplitObjects(orgelement.Foil.BaseObjectList, tmpElements, tmpBoundarys);
 
                 #region Material
                 this.MaterialList.Clear();
@@ -994,8 +994,8 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
 
                         if (boundData.type != BoundaryType.adiabat)
                         {
-                            PsiDetailElement.DetermineBoundaryType(orgelement.PsiProps.CalcType, boundData.psiRs, boundData.psiTemp, ref psiBoundaryType, ref psiSru, ref psiTemp);
-                            PsiDetailElement.DetermineBoundaryType(orgelement.PsiProps.CalcType, boundData.fRs, boundData.fTemp, ref fBoundaryType, ref fSru, ref fTemp);
+                            orgelement.CalculateSurfaceResistance(orgelement.PsiProps.CalcType, boundData.psiRs, boundData.psiTemp, ref psiBoundaryType, ref psiSru, ref psiTemp);
+                            orgelement.CalculateSurfaceResistance(orgelement.PsiProps.CalcType, boundData.fRs, boundData.fTemp, ref fBoundaryType, ref fSru, ref fTemp);
                         }
 
                         // One row for each polygon segment: n points give n−1 rows, and fewer than

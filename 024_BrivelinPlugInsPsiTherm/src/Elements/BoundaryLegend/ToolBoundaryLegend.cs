@@ -237,7 +237,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
             BaseObjectCollList GrenzenCol = new BaseObjectCollList();
             BaseObjectCollList GrenzElemente = new BaseObjectCollList();
 
-            PsiDetailElement.OL(psiDet.Foil.BaseObjectList, GrenzenCol, GrenzElemente);
+            PsiDetailElement.SplitObjects(psiDet.Foil.BaseObjectList, GrenzenCol, GrenzElemente);
 
             foreach (BoundaryElement Gl in GrenzElemente)
                 res.Add(Gl);

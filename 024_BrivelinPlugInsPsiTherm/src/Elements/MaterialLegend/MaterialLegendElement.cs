@@ -206,7 +206,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
             // is where GetColumnWidths places the headings.
             Vector2 pStart = new Vector2(this.Pos.x - dBoxWidth, this.Pos.y + matParams.Height * 0.5 - (double)(matParams.ColumnHeaderSize));
 
-            PsiDetailElement materialLegendPG = MaterialLegend.PsiDetailElement.Find(this.Foil as BFoil);
+            PsiDetailElement materialLegendPG = PsiDetailElement.Find(this.Foil as BFoil);
             if (materialLegendPG == null)
             {
                 // Without a detail element, or without materials, only the column headings are
@@ -405,7 +405,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
             base.OnReconstructReferences();
             // Serialized data does not hold the parent link. It is rebuilt from the first detail
             // element found on the same foil.
-            this.ParentObj = MaterialLegend.PsiDetailElement.Find(this.Foil as BFoil);
+            this.ParentObj = PsiDetailElement.Find(this.Foil as BFoil);
         }
         #endregion
 

@@ -249,7 +249,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
 
             BaseObjectCollList myAECCollection = new BaseObjectCollList();
             BaseObjectCollList tempColl = new BaseObjectCollList();
-            PsiDetailElement.OL(psiDet.Foil.BaseObjectList, myAECCollection, tempColl);
+            PsiDetailElement.SplitObjects(psiDet.Foil.BaseObjectList, myAECCollection, tempColl);
 
             List<MaterialItem> materialList = new List<MaterialItem>();
 

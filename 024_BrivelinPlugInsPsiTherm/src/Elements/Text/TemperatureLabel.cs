@@ -187,7 +187,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Text
 						// are drawn, so the stored text and line colours never change.
 						if( pos2.GetDistanceTo( parentDetail.PosOfMinTempInside ) < 1e-3 )
 						{
-							textColor = parentDetail.aql();
+							textColor = parentDetail.GetFRsiColor();
 							if (!textColor.IsEmpty)
 							{
 								textPropsTouse = new TextProperties( textProps ) ;

@@ -65,7 +65,7 @@ namespace Brivelin.PlugIns.PsiTherm.Views.Drawing.Legend
             // The three temporary lists are filled by SplitBgroup. The loops below assume the
             // boundary list holds only BoundaryElement and the section list only
             // UValueSectionElement, since they cast each item.
-            PsiDetailElement.SplitBgroup(p.Foil.BaseObjectList, tempElListData, tempBoundListData, tempULineListData);
+            PsiDetailElement.SplitObjectsWithUValues(p.Foil.BaseObjectList, tempElListData, tempBoundListData, tempULineListData);
 
             _elementList = new BaseObjectCollList();
             _roomColorList = new BaseObjectCollList();
