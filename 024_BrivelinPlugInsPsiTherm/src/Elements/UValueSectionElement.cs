@@ -699,12 +699,12 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 if (extBoundary != null)
                 {
                     // Check if we should take the climate station's factor
-                    BoundaryFxEntry fxEntry1 = PsiTherm.L.Fxlist.Find(delegate(BoundaryFxEntry entry)
+                    BoundaryFxEntry fxEntry1 = PsiTherm.Boundary4108Table.Fxlist.Find(delegate(BoundaryFxEntry entry)
                     {
                         return entry.Id == -1;
                     });
 
-                    BoundaryFxEntry fxEntry2 = PsiTherm.L.Fxlist.Find(delegate(BoundaryFxEntry entry)
+                    BoundaryFxEntry fxEntry2 = PsiTherm.Boundary4108Table.Fxlist.Find(delegate(BoundaryFxEntry entry)
                     {
                         return entry.Id == 0;
                     });

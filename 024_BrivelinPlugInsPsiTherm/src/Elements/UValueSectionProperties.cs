@@ -517,7 +517,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
     {
       double val = 1;
 
-      BoundaryFxEntry fx =PsiTherm.L.Fxlist.Find(
+      BoundaryFxEntry fx =PsiTherm.Boundary4108Table.Fxlist.Find(
                           delegate(BoundaryFxEntry f) { return f.ComboIndex == FxTypeIndex; }
                                   );
       if (fx != null) 
@@ -544,7 +544,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
     {
       string name = @"ChangeMe";
 
-      BoundaryFxEntry fx =PsiTherm.L.Fxlist.Find(
+      BoundaryFxEntry fx =PsiTherm.Boundary4108Table.Fxlist.Find(
                           delegate(BoundaryFxEntry f) { return f.ComboIndex == FxTypeIndex; }
                                   );
       if (fx != null) 
@@ -560,7 +560,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
     {
       string name = "";
 
-      BoundaryFxEntry fx =PsiTherm.L.Fxlist.Find(
+      BoundaryFxEntry fx =PsiTherm.Boundary4108Table.Fxlist.Find(
                           delegate(BoundaryFxEntry f) { return f.ComboIndex == FxTypeIndex; }
                                   );
       if (fx != null)

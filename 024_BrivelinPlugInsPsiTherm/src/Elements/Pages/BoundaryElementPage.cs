@@ -61,7 +61,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
                 // Offers only entries that match the boundary's kind: inside types, outside types,
                 // or earth and adiabatic types for every other kind. The combo box and list are
                 // filled in step so their indices match.
-                foreach (Boundary4108Entry en in PsiTherm.BoundaryTable.list)
+                foreach (Boundary4108Entry en in PsiTherm.Boundary4108Table.list)
                 {
                     switch (prop.BoundType)
                     {

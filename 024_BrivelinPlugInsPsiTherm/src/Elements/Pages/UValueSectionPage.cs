@@ -128,7 +128,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
       // the combo positions have to match each entry's ComboIndex for the lookups to work.
       fxOptionControl.Items.Clear();
 
-      foreach ( BoundaryFxEntry item in PsiTherm.fxTypes.Fxlist )
+      foreach ( BoundaryFxEntry item in PsiTherm.Boundary4108Table.Fxlist )
       {
         // Entries with a negative Id show only their long name. All others also show the short
         // name in front.
@@ -212,7 +212,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
         {
           // The entry with the stored index is looked up first. Id -1 marks a type that may not be
           // edited, so the selection is put back to it and a message is shown.
-          BoundaryFxEntry entro = PsiTherm.fxTypes.Fxlist.Find( delegate( BoundaryFxEntry entry ) { return entry.ComboIndex == p.FxTypeIndex; } );
+          BoundaryFxEntry entro = PsiTherm.Boundary4108Table.Fxlist.Find( delegate( BoundaryFxEntry entry ) { return entry.ComboIndex == p.FxTypeIndex; } );
           if ( entro.Id == -1 )
           {
             String s1 = ResourceHelper.GetString( "strUValueModulNoEditAllowed" );
@@ -225,7 +225,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
             return;
           }
 
-					BoundaryFxEntry entre = PsiTherm.fxTypes.Fxlist.Find( delegate( BoundaryFxEntry entry ) { return entry.ComboIndex == fxOptionControl.SelectedIndex; } );
+					BoundaryFxEntry entre = PsiTherm.Boundary4108Table.Fxlist.Find( delegate( BoundaryFxEntry entry ) { return entry.ComboIndex == fxOptionControl.SelectedIndex; } );
           // An index with no Fxlist entry resets both data and combo to the first item.
           if ( null == entre )
           {
@@ -288,7 +288,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
         // The entry with Id 0 is the one whose factor the user types in. Fxlist.Find returns null
         // when there is no such entry, and the comparisons below would then throw and end up in
         // the catch.
-        BoundaryFxEntry entry = PsiTherm.fxTypes.Fxlist.Find( delegate( BoundaryFxEntry entry2 ) { return entry2.Id == 0; } );
+        BoundaryFxEntry entry = PsiTherm.Boundary4108Table.Fxlist.Find( delegate( BoundaryFxEntry entry2 ) { return entry2.Id == 0; } );
         
         if ( !updateDialogData )
         {
@@ -296,7 +296,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
           txtLettering.Text = p.Lettering;
           lengthEdit.Value = p.UValueLenght;
 
-          BoundaryFxEntry selected = PsiTherm.fxTypes.Fxlist.Find( delegate( BoundaryFxEntry entry2 ) { return entry2.ComboIndex == p.FxTypeIndex; } );
+          BoundaryFxEntry selected = PsiTherm.Boundary4108Table.Fxlist.Find( delegate( BoundaryFxEntry entry2 ) { return entry2.ComboIndex == p.FxTypeIndex; } );
           if ( null != selected )
           {
             // Only the entry with Id 0 shows the stored FxValue; for every other entry the field
