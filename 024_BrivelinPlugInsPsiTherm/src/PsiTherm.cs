@@ -6,6 +6,7 @@ using Brivelin.CyCore.Licensing;
 using Brivelin.CyCore.PlugIn;
 using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 using Brivelin.PlugIns.PsiTherm.Forms;
+using Application = System.Windows.Forms.Application;
 
 namespace Brivelin.PlugIns.PsiTherm
 {

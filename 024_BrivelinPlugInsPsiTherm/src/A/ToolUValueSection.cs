@@ -15,6 +15,7 @@ using Brivelin.CyGUI.Base;
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.PlugIns.PsiTherm.Elements.Text;
 using Brivelin.PlugIns.PsiTherm.Elements.Tools;
+using Util = Brivelin.CyMath.Util;
 using Application = Brivelin.CyCore.Application;
 
 

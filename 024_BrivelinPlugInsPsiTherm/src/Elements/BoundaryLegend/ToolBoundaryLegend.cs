@@ -22,6 +22,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
     using PlugIns.PsiTherm.Elements.BoundaryLegend;
     using Brivelin.PrilaZo;
     using Brivelin.CyCore.Cursors;
+    using ResourceHelper = Brivelin.PlugIns.PsiTherm.ResourceHelper;
     using Application = Brivelin.CyCore.Application;
 
     /// <summary>

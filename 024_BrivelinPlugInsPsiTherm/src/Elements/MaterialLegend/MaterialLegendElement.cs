@@ -28,6 +28,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
 
     using Brivelin.PlugIns.PsiTherm.Printout;
     using Brivelin.PlugIns.PsiTherm.Utils;
+    using ResourceHelper = Brivelin.PlugIns.PsiTherm.ResourceHelper;
 
     [Serializable]
     public class MaterialLegendElement : AECElement, IToggleOffsetProvider, ICloneable, ISerializable, IPsiThermElement

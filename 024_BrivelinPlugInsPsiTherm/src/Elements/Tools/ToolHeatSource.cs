@@ -9,6 +9,7 @@ using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 using System.Windows.Forms;
+using Application = Brivelin.CyCore.Application;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements.Tools {
     /// <summary>

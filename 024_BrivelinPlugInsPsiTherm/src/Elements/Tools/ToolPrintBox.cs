@@ -11,6 +11,7 @@ using Brivelin.PrilaZo;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyMath.Geo3D;
 using System.Windows.Forms;
+using Application = Brivelin.CyCore.Application;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements.Tools {
     /// <summary>

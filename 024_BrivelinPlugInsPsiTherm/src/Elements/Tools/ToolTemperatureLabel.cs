@@ -14,6 +14,7 @@ using Brivelin.CyCore.Text;
 using Brivelin.PrilaZo.Windows.Forms;
 using Brivelin.PlugIns.PsiTherm.Elements.Text;
 using Brivelin.PlugIns.PsiTherm.Elements;
+using Util = Brivelin.CyMath.Util;
 using Application = Brivelin.CyCore.Application;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
