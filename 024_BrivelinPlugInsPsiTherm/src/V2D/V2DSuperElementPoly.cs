@@ -257,7 +257,7 @@ namespace Brivelin.PlugIns.PsiTherm.V2D
             {
                 // Any failure while building, such as an empty contour list, is logged and turns
                 // into a null result.
-                Logging.Log(this, "SuperelementPolyCreation failed.", ex);
+                Logging.Log(this, "SuperelementPolyCreation failed.", ex, LoggingType.ExceptionCaught);
                 ret = null;
             }
 

@@ -237,7 +237,7 @@ namespace Brivelin.PlugIns.PsiTherm.V2D
             catch (Exception ex)
             {
                 // Any exception during building is logged and yields null.
-                Logging.Log(this, "SuperelementPolyCreation failed.", ex);
+                Logging.Log(this, "SuperelementPolyCreation failed.", ex, LoggingType.ExceptionCaught);
                 ret = null;
             }
 

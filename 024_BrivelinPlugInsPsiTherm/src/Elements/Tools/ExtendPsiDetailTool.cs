@@ -144,7 +144,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 			}
 			catch (Exception x)
 			{
-				Logging.Log(this, "ExtendPsiDetailTool-", x, true);
+				Logging.Log(this, "ExtendPsiDetailTool-", x, LoggingType.ExceptionCaught);
 			}
 		}
 		/// <summary>Übergibt einen Punkt an das DynamicTool-Objekt.</summary>
@@ -235,7 +235,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 			}
 			catch (Exception x)
 			{
-				Logging.Log(this, "ExtendPsiDetailTool/TransferPoint", x, true);
+				Logging.Log(this, "ExtendPsiDetailTool/TransferPoint", x, LoggingType.ExceptionCaught);
 			}
 
 			return result;

@@ -687,7 +687,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
             double plumbPoint = 0;
             double distance = 0;
             // distanz ermitteln
-            if (Vector3.PlumbPoint(_point, element.StartPoint, element.EndPoint, out distance) == null)
+            if (Vector3.PlumbPoint(_point, element.StartPoint, element.EndPoint, ref distance) == null)
                return false;
 
             // Vorzeichen umkehren
@@ -730,7 +730,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                newPoint1 -= _vectorOk;
 
                // Ermittelt neu den Startpunkt
-               Vector3 _vec = Vector3.PlumbPoint(newPoint1, element.StartPoint, element.EndPoint, out plumbPoint);
+               Vector3 _vec = Vector3.PlumbPoint(newPoint1, element.StartPoint, element.EndPoint, ref plumbPoint);
                if (_vec == null)
                   return false;
 
@@ -753,7 +753,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                newPoint2 += _vectorOk;
 
                // Ermittelt neu den Endpunkt
-               Vector3 _vec = Vector3.PlumbPoint(newPoint2, element.StartPoint, element.EndPoint, out plumbPoint);
+               Vector3 _vec = Vector3.PlumbPoint(newPoint2, element.StartPoint, element.EndPoint, ref plumbPoint);
                if (_vec == null)
                   return false;
 
