@@ -432,7 +432,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
                 if (!drawOnlyRoomNumber)
                 {
                     // The text angle is taken from PP1 to PP2 as they stand after this call.
-                    bool reverted = A.QE.aoo(ref PP1, ref PP2);
+                    bool reverted = VectorOrder.SortAscending(ref PP1, ref PP2);
                     Vector2 m = PP2 - PP1;
 
                     txtProps.Angle = Math.Atan2(m.y, m.x);
