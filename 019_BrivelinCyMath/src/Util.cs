@@ -57,7 +57,9 @@ namespace Brivelin.CyMath {
 		public enum VectorSide {
 			RightSide = -1,
 			Collinear = 0,
-			LeftSide = 1
+			LeftSide = 1,
+			// names of another version 024 uses
+			On = Collinear
 		}
 
 		/// <summary>

@@ -21,6 +21,10 @@ namespace Brivelin.PlugIns.PsiTherm
     earth = 4,
     insideFree = 5,
     outsideFree = 6,
+    // names of another version the legend and boundary page read, added at the end
+    freeFloor = 7,
+    freeCeiling = 8,
+    earthUnsteadywise = 9
   }
 
   public enum eCalculationType

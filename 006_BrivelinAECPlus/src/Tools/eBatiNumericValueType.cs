@@ -19,5 +19,8 @@ public enum eBatiNumericValueType
     AbsoluteValue = Nothing,
     GeoLenMeter = Length,
     // name of another version 010 uses
-    Value = Nothing
+    Value = Nothing,
+    // names of another version 024 uses
+    Temperature,
+    Tag
 }

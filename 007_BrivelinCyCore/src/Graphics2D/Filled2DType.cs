@@ -22,6 +22,9 @@ namespace Brivelin.CyCore.Graphics2D
 		SolidColor = Poly,
 		SolidFill = Poly,
 		FilledAndStroked = Poly,
-		TYPE2
+		TYPE2,
+		// names of another version 024 uses
+		NoFilling = None,
+		JisauberfuellteFlaechen = Poly
 	}
 }

@@ -7,5 +7,7 @@ namespace Brivelin.CyCore.Measurement
 		/// </summary>
 		Slash,
 		Circle,
+		// names of another version 024 uses
+		Ticks
 	}
 }

@@ -10,7 +10,9 @@ namespace Brivelin.CyCore.Text
 	/// </summary>
 	public enum ChildTextLabelType{ PlainText, BaseLine, RoundBoxItemText, RoundBox, Rect,
  // names of another version 010 uses
- Allround = RoundBox
+ Allround = RoundBox,
+ // names of another version 024 uses
+ Note = PlainText
  }
 
 	/// <summary>

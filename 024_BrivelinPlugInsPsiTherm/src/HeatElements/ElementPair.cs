@@ -190,7 +190,7 @@ namespace HeatElements
             {
                 // The model takes the two values in reverse order: its second parameter fills
                 // "second" and its third fills "first".
-                return model.Calc_DeltaTF(firstElement, ref second, ref first);
+                return model.Calc_DeltaTF(firstElement, out second, out first);
             }
 
             // These start at 0, so the sum for an element whose call fails starts from zero in its
@@ -200,8 +200,8 @@ namespace HeatElements
             double secondA = 0;
             double secondB = 0;
 
-            bool okA = model.Calc_DeltaTF(firstElement, ref secondA, ref firstA);
-            bool okB = model.Calc_DeltaTF(secondElement, ref secondB, ref firstB);
+            bool okA = model.Calc_DeltaTF(firstElement, out secondA, out firstA);
+            bool okB = model.Calc_DeltaTF(secondElement, out secondB, out firstB);
             // Both calls always run, because "|" does not short-circuit. One success is enough,
             // and the sums then include both elements' slots.
             if (okA | okB)

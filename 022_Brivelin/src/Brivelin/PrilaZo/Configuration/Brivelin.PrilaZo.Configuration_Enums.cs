@@ -44,7 +44,9 @@ namespace Brivelin.PrilaZo.Configuration
     , TempPath
     , AppPath
     , Resource
-    , Auto
+    , Auto,
+    // names of another version 024 uses
+    User = LocalUserAppData
   }
 
   /// <summary>
