@@ -3824,7 +3824,9 @@ namespace Brivelin.CyCore
             WithoutUndo = None,
             // names of another version 024 uses
             On = CreateItem,
-            OpenEntry = CreateItem
+            OpenEntry = CreateItem,
+            // names of another version 024 uses
+            _NoMode = None
         }
     }
 }

@@ -25,7 +25,9 @@ namespace Brivelin.CyCore
       CanMirrorVertical = 0x80,
       // names of another version 024 uses
       resize = Resize,
-      Move = 0x100
+      Move = 0x100,
+      // names of another version 024 uses
+      PointsOnly = AddPoints|RemovePoints
    }
  
 }

@@ -53,7 +53,9 @@ namespace Brivelin.CyCore
       UpdateNamesDict = UpdateBaseObjectViews,
       Computing = WaitCursor,
       applicationLockedByUpdate = AccumulateUpdates,
-      prv = None
+      prv = None,
+      // names of another version 024 uses
+      Unmanaged = None
    }
 
 }

@@ -35,7 +35,10 @@ namespace Brivelin.CyCore
       modifyCursor = ReplaceCursor,
       RemoveCursor = ClearCursor,
       Insert = InvalidateView,
-      boundaryChanging = InvalidateView
+      boundaryChanging = InvalidateView,
+      // names of another version 024 uses
+      Decoration,
+      TimedPaint
    }
 
 }

@@ -30,7 +30,9 @@ namespace Brivelin.CyCore.Cursors
             polyLineToCursor = RubberLine,
             Polygon = RubberLine,
             MoveObject = RubberArrow,
-            Paint
+            Paint,
+            // names of another version 024 uses
+            Cross = CrossWire
         }
 
         protected CursorType cursorType;

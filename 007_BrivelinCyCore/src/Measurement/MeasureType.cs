@@ -15,6 +15,8 @@ namespace Brivelin.CyCore.Measurement
     CumulativeNPoints,
 		// names of another version 024 uses
 		Distance = Single,
-		Length = Single
+		Length = Single,
+		// names of another version 024 uses
+		Chain = CumulativeNPoints
     }
 }

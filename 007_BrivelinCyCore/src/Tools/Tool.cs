@@ -69,7 +69,10 @@ namespace Brivelin.CyCore.Tools
          DisableUI = Exclusive,
          Off = Nestable,
          nonExclusive = Nestable,
-         IfPossible = Autoselect
+         IfPossible = Autoselect,
+         // names of another version 024 uses
+         AllowAll = Nestable,
+         Mutually = Exclusive
       }
 
       public enum Result
@@ -115,7 +118,10 @@ namespace Brivelin.CyCore.Tools
          Error = Abort,
          CleanedUp = Exit,
          EVENT_NOT_HANDLED,
-         NoData
+         NoData,
+         // names of another version 024 uses
+         NotChangedFinished = Done,
+         DisregardResult
       }
 
       [Flags]

@@ -60,7 +60,9 @@ namespace Brivelin.CyCore.UndoRedo
 			Element_Undo = Changed,
 			RotateObject = Rotated,
 			ArrayEntry,
-			Default
+			Default,
+			// names of another version 024 uses
+			DoCommit
 		}
 		#endregion //UndoType
 

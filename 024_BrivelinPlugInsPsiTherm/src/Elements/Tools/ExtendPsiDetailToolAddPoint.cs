@@ -11,8 +11,6 @@ using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
-using Message=Brivelin.CyCore.Management.ViewMapEvent.Message;
-using Graphics=Brivelin.CyCore.Imaging.Graphics;
 using Brivelin.PlugIns;
 using Brivelin.PlugIns.PsiTherm.Elements.Tools;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;

@@ -11,7 +11,6 @@ using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.PrilaZo;
 using Brivelin.PlugIns;
-using Message=Brivelin.CyCore.Management.ViewMapEvent.Message;
 using Brivelin.PlugIns.PsiTherm.Elements.Tools;
 
 
