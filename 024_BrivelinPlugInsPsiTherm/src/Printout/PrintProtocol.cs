@@ -49,10 +49,10 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
         {
             get
             {
-                // When PsiTherm.useMode is below 1, the getter puts OE.prefix and a separator in
+                // When PsiTherm.ag is below 1, the getter puts OE.prefix and a separator in
                 // front of the stored name. The setter stores the raw value, so reading Name and
                 // writing it back adds the prefix a second time.
-                if (PsiTherm.useMode < 1L)
+                if (PsiTherm.ag < 1L)
                 {
                     return (OE.prefix + TF.L(1) + this.name);
                 }
@@ -148,7 +148,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
 
                         // The same useMode check as in Name: below 1, OE.postfix is drawn in small
                         // gray text across the middle band (y 11..21) of the swatch.
-                        if (PsiTherm.useMode < 1L)
+                        if (PsiTherm.ag < 1L)
                         {
                             Font font2 = new Font(TF.L(0x74ac), 6f);
                             RectangleF layoutRectangle = new RectangleF(1f, 11f, 30f, 10f);
@@ -352,7 +352,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
             {
                 // Same prefix rule as MaterialItem.Name: the getter adds it and the setter stores
                 // the raw text.
-                if (PsiTherm.useMode < 1L)
+                if (PsiTherm.ag < 1L)
                 {
                     return (OE.prefix + TF.L(1) + this.name);
                 }
@@ -370,7 +370,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
             {
                 // ShortName is prefixed under the same condition, so both the short name and the
                 // long name carry the prefix when useMode is below 1.
-                if (PsiTherm.useMode < 1L)
+                if (PsiTherm.ag < 1L)
                 {
                     return (OE.prefix + TF.L(1) + this.shortName);
                 }
@@ -1373,7 +1373,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
         {
             get
             {
-                if (PsiTherm.useMode < 1L)
+                if (PsiTherm.ag < 1L)
                 {
                     return (OE.prefix + TF.L(1) + this.shortName);
                 }
@@ -1389,7 +1389,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
         {
             get
             {
-                if (PsiTherm.useMode < 1L)
+                if (PsiTherm.ag < 1L)
                 {
                     return (OE.prefix + TF.L(1) + this.name);
                 }
@@ -1474,7 +1474,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                     {
                         graphics.FillRectangle(this.brush, 0, 0, size, size);
 
-                        if (PsiTherm.useMode < 1L)
+                        if (PsiTherm.ag < 1L)
                         {
                             Font font2 = new Font(TF.L(0x74ac), 6f);
                             RectangleF tf2 = new RectangleF(1f, 11f, 30f, 10f);
@@ -1851,14 +1851,14 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
         }
 
         /// <summary>
-        /// Read-only and not stored. It is true only when PsiTherm.useMode is exactly 5, so it
+        /// Read-only and not stored. It is true only when PsiTherm.ag is exactly 5, so it
         /// follows the current mode at the moment of reading.
         /// </summary>
         public bool Enterprise
         {
             get
             {
-                return (PsiTherm.useMode == 5L);
+                return (PsiTherm.ag == 5L);
             }
         }
     }
