@@ -63,7 +63,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				// Register all the new elements to the document manager
 				this.Init();
 				// The document and view events are wired before the host reference is stored. The
-				// ApplicationClosing and MDIParentTool subscriptions below depend on m_plugInHost
+				// ApplicationClosing and MDIParentTool subscriptions below depend on this.plugInHost
 				// being assigned first.
 				Application.DocManager.DocumentCreated += new DocumentEventHandler(this.OnDocumentCreated);
 				Application.DocManager.DocumentBeforeWriting += new DocumentEventHandler(this.OnDocumentBeforeWriting);
@@ -74,9 +74,9 @@ namespace Brivelin.PlugIns.PsiTherm
 				Application.DocManager.DocumentWritten += new DocumentEventHandler(this.OnDocumentWritten);
 				Application.DocManager.DocumentWriting += new DocumentCancelEventHandler(this.OnDocumentWriting);
 				Application.DocManager.DocumentDeserialized += new DocumentEventHandler(this.OnDocumentDeserialized);
-				m_plugInHost = plugInHost;
-				m_plugInHost.ApplicationClosing += new ApplicationClosingEventHandler(this.OnApplicationAboutToClose);
-				m_plugInHost.MDIParentTool += new MDIParentToolEventHandler(this.OnMDIParentTool);
+				this.plugInHost = plugInHost;
+				this.plugInHost.ApplicationClosing += new ApplicationClosingEventHandler(this.OnApplicationAboutToClose);
+				this.plugInHost.MDIParentTool += new MDIParentToolEventHandler(this.OnMDIParentTool);
 				BaseProperties.AddingDialogPages += new AddDialogPagesEventHandler(this.OnAddingDialogPages);
 
 				// Add variables to the global text variables
@@ -163,7 +163,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				SubMenuCategories newSubCategory = SubMenuCategories.Last;
 				// The main entry is placed last in the Optimize menu.
 				PlugInMenuEntry plugInMenuEntry1 = new PlugInMenuEntry(this, ResourceHelper.GetString(C3D.CS.CH(665)), mainCategory, newSubCategory, new MenuEntryEventHandler(this.plugInMenuEntry_Click));
-				m_plugInHost.MenuAddEntry(plugInMenuEntry1);
+				this.plugInHost.MenuAddEntry(plugInMenuEntry1);
 
 				// Add PlugIn-Tools to new category
 				m_plugInDetailsCategory = new CategoryToolsData(new Guid(C3D.CS.CH(694)));
@@ -682,28 +682,28 @@ namespace Brivelin.PlugIns.PsiTherm
 				}
 
 				string categoryName = ResourceHelper.GetString(C3D.CS.CH(771)); // name of Product-Level-Category
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(PsiDetailElement), ResourceHelper.GetString(C3D.CS.CH(5544)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(PsiNetElement), ResourceHelper.GetString(C3D.CS.CH(5577)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(PsiColorElement), ResourceHelper.GetString(C3D.CS.CH(5622)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(PsiIsoElement), ResourceHelper.GetString(C3D.CS.CH(5671)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(HeatFlowColorElement), ResourceHelper.GetString(C3D.CS.CH(5716)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(HeatFlowIsoElement), ResourceHelper.GetString(C3D.CS.CH(5775)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(HeatFlowArrowElement), ResourceHelper.GetString(C3D.CS.CH(5830)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(SuperElementPoly), ResourceHelper.GetString(C3D.CS.CH(5889)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(SuperCrossSecElement), ResourceHelper.GetString(C3D.CS.CH(5932)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(HeatSourceElement), ResourceHelper.GetString(C3D.CS.CH(5977)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(BoundaryElement), ResourceHelper.GetString(C3D.CS.CH(6016)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(UValueSectionElement), ResourceHelper.GetString(C3D.CS.CH(6051)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(PsiPrintBoxElement), ResourceHelper.GetString(C3D.CS.CH(6110)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(TemperatureLabel), ResourceHelper.GetString(C3D.CS.CH(6165)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(ColorBarElement), ResourceHelper.GetString(C3D.CS.CH(6230)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(MaterialLegendElement), ResourceHelper.GetString(C3D.CS.CH(6265)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(BoundaryLegendElement), ResourceHelper.GetString(C3D.CS.CH(6312)));
-				m_plugInHost.RegisterBaseObjectType(categoryName, typeof(PsiModuleSymbol), ResourceHelper.GetString(C3D.CS.CH(6359)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(PsiDetailElement), ResourceHelper.GetString(C3D.CS.CH(5544)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(PsiNetElement), ResourceHelper.GetString(C3D.CS.CH(5577)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(PsiColorElement), ResourceHelper.GetString(C3D.CS.CH(5622)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(PsiIsoElement), ResourceHelper.GetString(C3D.CS.CH(5671)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(HeatFlowColorElement), ResourceHelper.GetString(C3D.CS.CH(5716)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(HeatFlowIsoElement), ResourceHelper.GetString(C3D.CS.CH(5775)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(HeatFlowArrowElement), ResourceHelper.GetString(C3D.CS.CH(5830)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(SuperElementPoly), ResourceHelper.GetString(C3D.CS.CH(5889)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(SuperCrossSecElement), ResourceHelper.GetString(C3D.CS.CH(5932)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(HeatSourceElement), ResourceHelper.GetString(C3D.CS.CH(5977)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(BoundaryElement), ResourceHelper.GetString(C3D.CS.CH(6016)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(UValueSectionElement), ResourceHelper.GetString(C3D.CS.CH(6051)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(PsiPrintBoxElement), ResourceHelper.GetString(C3D.CS.CH(6110)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(TemperatureLabel), ResourceHelper.GetString(C3D.CS.CH(6165)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(ColorBarElement), ResourceHelper.GetString(C3D.CS.CH(6230)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(MaterialLegendElement), ResourceHelper.GetString(C3D.CS.CH(6265)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(BoundaryLegendElement), ResourceHelper.GetString(C3D.CS.CH(6312)));
+				this.plugInHost.RegisterBaseObjectType(categoryName, typeof(PsiModuleSymbol), ResourceHelper.GetString(C3D.CS.CH(6359)));
 
 				// Register standard default style properties
 				PsiDetailProperties splProps = new PsiDetailProperties(typeof(PsiDetailElement), (int)0);
-				m_plugInHost.RegisterBasePropertiesObject(splProps);
+				this.plugInHost.RegisterBasePropertiesObject(splProps);
 
 				Color colorStandard = System.Drawing.Color.LightGray;
 				Color colorStandard2 = Color.Black;
@@ -717,16 +717,16 @@ namespace Brivelin.PlugIns.PsiTherm
 				// An alpha of 255 makes the outline fully opaque black.
 				detailFilledProps.LineProps.LineColor = Color.FromArgb(255, colorStandard2);
 				detailFilledProps.WithScaling = false;
-				m_plugInHost.RegisterBasePropertiesObject(detailFilledProps);
+				this.plugInHost.RegisterBasePropertiesObject(detailFilledProps);
 
 				// Register rect homogene section default style properties
 				SuperElementBaseProperties detailElementHomogenousProps = new SuperElementBaseProperties(typeof(SuperElementRect), (int)0);
 				colorStandard = Color.OrangeRed;
 				colorStandard2 = Color.OrangeRed;
-				m_plugInHost.RegisterBasePropertiesObject(detailElementHomogenousProps);
+				this.plugInHost.RegisterBasePropertiesObject(detailElementHomogenousProps);
 				detailFilledProps = new Filled2DProperties(typeof(SuperElementRect), (int)0, Filled2DType.INSIDE_FILLED);
 				detailFilledProps.WithScaling = false;
-				m_plugInHost.RegisterBasePropertiesObject(detailFilledProps);
+				this.plugInHost.RegisterBasePropertiesObject(detailFilledProps);
 
 				// Register poly homogene section default style properties
 				colorStandard = Color.YellowGreen;
@@ -737,10 +737,10 @@ namespace Brivelin.PlugIns.PsiTherm
 				detailElementHomogenousProps.FillProps.FillStyle = Brivelin.CyGUI.Drawing.FillStyle.Solid;
 				// An alpha of 80 out of 255 gives about 31 % opacity for the yellow-green fill.
 				detailElementHomogenousProps.FillProps.FillColor = Color.FromArgb(80, colorStandard.R, colorStandard.G, colorStandard.B);
-				m_plugInHost.RegisterBasePropertiesObject(detailElementHomogenousProps);
+				this.plugInHost.RegisterBasePropertiesObject(detailElementHomogenousProps);
 				detailFilledProps = new Filled2DProperties(typeof(SuperElementPoly), (int)0, Filled2DType.LINES_ONLY);
 				detailFilledProps.WithScaling = false;
-				m_plugInHost.RegisterBasePropertiesObject(detailFilledProps);
+				this.plugInHost.RegisterBasePropertiesObject(detailFilledProps);
 
 				// Register crosssection homogene section default style properties
 				colorStandard = Color.YellowGreen;
@@ -750,21 +750,21 @@ namespace Brivelin.PlugIns.PsiTherm
 
 				detailElementHomogenousProps.FillProps.FillStyle = Brivelin.CyGUI.Drawing.FillStyle.Solid;
 				detailElementHomogenousProps.FillProps.FillColor = Color.FromArgb(80, colorStandard.R, colorStandard.G, colorStandard.B);
-				m_plugInHost.RegisterBasePropertiesObject(detailElementHomogenousProps);
+				this.plugInHost.RegisterBasePropertiesObject(detailElementHomogenousProps);
 				detailFilledProps = new Filled2DProperties(typeof(SuperCrossSecElement), (int)0, Filled2DType.LINES_ONLY);
 				detailFilledProps.WithScaling = false;
-				m_plugInHost.RegisterBasePropertiesObject(detailFilledProps);
+				this.plugInHost.RegisterBasePropertiesObject(detailFilledProps);
 
 				Shape2DProperties shlineProps = new Shape2DProperties(typeof(SuperCrossSecElement), (int)0);
-				m_plugInHost.RegisterBasePropertiesObject(shlineProps);
+				this.plugInHost.RegisterBasePropertiesObject(shlineProps);
 
 				// Register heatsource default style properties
 				HeatSourceProperties detailElementHeatSourceProps = new HeatSourceProperties(typeof(HeatSourceElement), (int)0);
-				m_plugInHost.RegisterBasePropertiesObject(detailElementHeatSourceProps);
+				this.plugInHost.RegisterBasePropertiesObject(detailElementHeatSourceProps);
 
 				// Register heatsource shape default style properties
 				Shape2DProperties shapeProps = new Shape2DProperties(typeof(HeatSourceElement), (int)0);
-				m_plugInHost.RegisterBasePropertiesObject(shapeProps);
+				this.plugInHost.RegisterBasePropertiesObject(shapeProps);
 
 				// Register inside-boundary default style properties
 				int iBoundaryKind = (int)BoundaryKind.BOUNDARY_INSIDE;
@@ -772,18 +772,18 @@ namespace Brivelin.PlugIns.PsiTherm
 				// mode passed to the boundary tools and the kind the elements use, otherwise an
 				// element gets no matching default style.
 				BoundaryPropertries detailElementBoundaryProps = new BoundaryPropertries(typeof(BoundaryElement), iBoundaryKind, BoundaryType.inside);
-				m_plugInHost.RegisterBasePropertiesObject(detailElementBoundaryProps);
+				this.plugInHost.RegisterBasePropertiesObject(detailElementBoundaryProps);
 				Filled2DProperties detailBoundaryFilledProps = new Filled2DProperties(typeof(BoundaryElement), iBoundaryKind, Filled2DType.LINES_ONLY);
 				detailBoundaryFilledProps.LineProps.LineColor = Color.Orange;
 				detailBoundaryFilledProps.LineProps.PenStyle = Brivelin.CyGUI.Drawing.PenStyle.Dash;
 				detailBoundaryFilledProps.LineProps.Width = 0.25f;
 				detailBoundaryFilledProps.WithScaling = false;
-				m_plugInHost.RegisterBasePropertiesObject(detailBoundaryFilledProps);
+				this.plugInHost.RegisterBasePropertiesObject(detailBoundaryFilledProps);
 
 				// Register outside-boundary default style properties
 				iBoundaryKind = (int)BoundaryKind.BOUNDARY_OUTSIDE;
 				detailElementBoundaryProps = new BoundaryPropertries(typeof(BoundaryElement), iBoundaryKind, BoundaryType.outside);
-				m_plugInHost.RegisterBasePropertiesObject(detailElementBoundaryProps);
+				this.plugInHost.RegisterBasePropertiesObject(detailElementBoundaryProps);
 				detailBoundaryFilledProps = new Filled2DProperties(typeof(BoundaryElement), iBoundaryKind, Filled2DType.LINES_ONLY);
 				detailBoundaryFilledProps.LineProps.LineColor = Color.Blue;
 				detailBoundaryFilledProps.LineProps.PenStyle = Brivelin.CyGUI.Drawing.PenStyle.Dash;
@@ -791,12 +791,12 @@ namespace Brivelin.PlugIns.PsiTherm
 				// colour, so the two kinds can be told apart.
 				detailBoundaryFilledProps.LineProps.Width = 0.5f;
 				detailBoundaryFilledProps.WithScaling = false;
-				m_plugInHost.RegisterBasePropertiesObject(detailBoundaryFilledProps);
+				this.plugInHost.RegisterBasePropertiesObject(detailBoundaryFilledProps);
 
 				// Register free-boundary default style properties
 				iBoundaryKind = (int)BoundaryKind.BOUNDARY_FREE;
 				detailElementBoundaryProps = new BoundaryPropertries(typeof(BoundaryElement), iBoundaryKind, BoundaryType.free);
-				m_plugInHost.RegisterBasePropertiesObject(detailElementBoundaryProps);
+				this.plugInHost.RegisterBasePropertiesObject(detailElementBoundaryProps);
 				detailBoundaryFilledProps = new Filled2DProperties(typeof(BoundaryElement), iBoundaryKind, Filled2DType.LINES_ONLY);
 				detailBoundaryFilledProps.LineProps.LineColor = Color.Black;
 				// Free boundaries use DashDot in black, which sets them apart from the dashed
@@ -804,26 +804,26 @@ namespace Brivelin.PlugIns.PsiTherm
 				detailBoundaryFilledProps.LineProps.PenStyle = Brivelin.CyGUI.Drawing.PenStyle.DashDot;
 				detailBoundaryFilledProps.LineProps.Width = 0.5f;
 				detailBoundaryFilledProps.WithScaling = false;
-				m_plugInHost.RegisterBasePropertiesObject(detailBoundaryFilledProps);
+				this.plugInHost.RegisterBasePropertiesObject(detailBoundaryFilledProps);
 
 				// Register U-Value section default style properties
 				UValueSectionProperties detailElementUValueSectionProperties = new UValueSectionProperties(typeof(UValueSectionElement), (int)0);
 				detailElementUValueSectionProperties.FillProps.FillStyle = Brivelin.CyGUI.Drawing.FillStyle.Solid;
 				detailElementUValueSectionProperties.FillProps.FillColor = Color.White;
-				m_plugInHost.RegisterBasePropertiesObject(detailElementUValueSectionProperties);
+				this.plugInHost.RegisterBasePropertiesObject(detailElementUValueSectionProperties);
 
 				// register modulesymbol default style properties
 				PsiModuleProperties moduleProperties = new PsiModuleProperties(typeof(PsiModuleSymbol), (int)0);
-				m_plugInHost.RegisterBasePropertiesObject(moduleProperties);
+				this.plugInHost.RegisterBasePropertiesObject(moduleProperties);
 
 				// Register temperature label default style properties
 				TemperatureLabelProperties temperatureLabelProperties = new TemperatureLabelProperties();
-				m_plugInHost.RegisterBasePropertiesObject(temperatureLabelProperties);
+				this.plugInHost.RegisterBasePropertiesObject(temperatureLabelProperties);
 				TextProperties temperatureLabelTextProps = new TextProperties(typeof(TemperatureLabel), (int)0);
 				// Temperature labels are sized in world units at 2.5, so they scale with the
 				// drawing.
 				temperatureLabelTextProps.TextData.WorldHeight = 2.5;
-				m_plugInHost.RegisterBasePropertiesObject(temperatureLabelTextProps);
+				this.plugInHost.RegisterBasePropertiesObject(temperatureLabelTextProps);
 
 				// PrintBox default style
 				Filled2DProperties printBoxProperties = new Filled2DProperties(typeof(PsiPrintBoxElement), 0, Filled2DType.INSIDE_FILLED);
@@ -833,19 +833,19 @@ namespace Brivelin.PlugIns.PsiTherm
 				// registered as SHAPE_ONLY.
 				printBoxProperties.Filled2DType = Filled2DType.SHAPE_ONLY;
 				printBoxProperties.WithScaling = false;
-				m_plugInHost.RegisterBasePropertiesObject(printBoxProperties);
+				this.plugInHost.RegisterBasePropertiesObject(printBoxProperties);
 
 				// Colorbar default style
 				ColorBarProperties colorBarProperties = new ColorBarProperties(typeof(ColorBarElement), (int)0);
-				m_plugInHost.RegisterBasePropertiesObject(colorBarProperties);
+				this.plugInHost.RegisterBasePropertiesObject(colorBarProperties);
 
 				// MaterialLegend default style
 				MaterialLegendProperties materialLegendProps = new MaterialLegendProperties(typeof(MaterialLegendElement), (int)0);
-				m_plugInHost.RegisterBasePropertiesObject(materialLegendProps);
+				this.plugInHost.RegisterBasePropertiesObject(materialLegendProps);
 
 				// BoundaryLegend default style
 				BoundaryLegendProperties boundaryLegendProps = new BoundaryLegendProperties(typeof(BoundaryLegendElement), (int)0);
-				m_plugInHost.RegisterBasePropertiesObject(boundaryLegendProps);
+				this.plugInHost.RegisterBasePropertiesObject(boundaryLegendProps);
 
 				// Registre Module Filetype for IO-Manager
 				IORegister ioRegisterModule = new IORegister(Brivelin.PlugIns.PsiTherm.Resources.Strings.strModuleBB2FileDescription);
@@ -862,25 +862,25 @@ namespace Brivelin.PlugIns.PsiTherm
 				m_iOIdModuleSymbol = IOManager.IORegistry.Add(ioRegisterModule);
 
 				PlugInMenuEntry plugInMenuEntry2 = new PlugInMenuEntry(this, ResourceHelper.GetString(C3D.CS.CH(6390)), MenuCategories.Project, SubMenuCategories.PsiThermUserdefSectionLibrary, new MenuEntryEventHandler(this.plugInMenuEntrySectionLibrary_Click));
-				m_plugInHost.MenuAddEntry(plugInMenuEntry2);
+				this.plugInHost.MenuAddEntry(plugInMenuEntry2);
 				PlugInMenuEntry plugInMenuEntry3 = new PlugInMenuEntry(this, ResourceHelper.GetString(C3D.CS.CH(6435)), MenuCategories.New, SubMenuCategories.New2, new MenuEntryEventHandler(this.plugInMenuEntryMirrored_Click));
-				m_plugInHost.MenuAddEntry(plugInMenuEntry3);
+				this.plugInHost.MenuAddEntry(plugInMenuEntry3);
 
 				// Register the category to Brivelin.
-				m_plugInHost.CategoryAddTools(m_plugInDetailsCategory);
+				this.plugInHost.CategoryAddTools(m_plugInDetailsCategory);
 
 				// Add Psi template
 				ProjectStartCategorie psiStartCategorie = new ProjectStartCategorie(ResourceHelper.GetString(C3D.CS.CH(6482)), 20, true);
 				// The template start category and the mirrored menu entry share the same handler.
 				psiStartCategorie.projectStartCategorieEventHandler += new Brivelin.CyCore.PlugIn.ProjectStartCategorieEventHandler(this.plugInMenuEntryMirrored_Click);
-				m_plugInHost.AddProjectStartCategorie(psiStartCategorie);
+				this.plugInHost.AddProjectStartCategorie(psiStartCategorie);
 
 				// Only levels above 5 get the BB2 start category.
 				if (m_nProfessionalizationLevel > 5L)
 				{
 					ProjectStartCategorie psiStartCategorieBB2 = new ProjectStartCategorie(Brivelin.PlugIns.PsiTherm.Resources.Strings.strModuleTypBB2, 20, true);
 					psiStartCategorieBB2.projectStartCategorieEventHandler += new Brivelin.CyCore.PlugIn.ProjectStartCategorieEventHandler(this.plugInMenuEntry_Click);
-					m_plugInHost.AddProjectStartCategorie(psiStartCategorieBB2);
+					this.plugInHost.AddProjectStartCategorie(psiStartCategorieBB2);
 				}
 
 				// Levels above 4 get the own-module start category. Together with the check above,
@@ -889,7 +889,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				{
 					ProjectStartCategorie psiStartCategoriePH = new ProjectStartCategorie(Brivelin.PlugIns.PsiTherm.Resources.Strings.strModuleTypOwn, 20, true);
 					psiStartCategoriePH.projectStartCategorieEventHandler += new Brivelin.CyCore.PlugIn.ProjectStartCategorieEventHandler(this.plugInMenuEntryOwn_Click);
-					m_plugInHost.AddProjectStartCategorie(psiStartCategoriePH);
+					this.plugInHost.AddProjectStartCategorie(psiStartCategoriePH);
 				}
 
 				// Load some resources
