@@ -166,13 +166,13 @@ namespace Brivelin.PlugIns.PsiTherm
 				this.plugInHost.MenuAddEntry(plugInMenuEntry1);
 
 				// Add PlugIn-Tools to new category
-				m_plugInDetailsCategory = new CategoryToolsData(new Guid(C3D.CS.CH(694)));
-				m_plugInDetailsCategory.CategoryPlugIn = this;
-				m_plugInDetailsCategory.CategoryAndToolsImageList = m_plugInDetailsCategoryImageList;
-				m_plugInDetailsCategory.CategoryImageIndex = imgIndexProjectionTB;
-				m_plugInDetailsCategory.CategoryName = ResourceHelper.GetString(C3D.CS.CH(771));
-				m_plugInDetailsCategory.CategoryToolTipText = m_plugInDetailsCategory.CategoryName;
-				m_plugInDetailsCategory.CategoryTools = new ToolsDataList();
+				this.categoryToolsData = new CategoryToolsData(new Guid(C3D.CS.CH(694)));
+				this.categoryToolsData.CategoryPlugIn = this;
+				this.categoryToolsData.CategoryAndToolsImageList = m_plugInDetailsCategoryImageList;
+				this.categoryToolsData.CategoryImageIndex = imgIndexProjectionTB;
+				this.categoryToolsData.CategoryName = ResourceHelper.GetString(C3D.CS.CH(771));
+				this.categoryToolsData.CategoryToolTipText = this.categoryToolsData.CategoryName;
+				this.categoryToolsData.CategoryTools = new ToolsDataList();
 
 				// Build neu Detail
 				ToolsData toolDetails = new ToolsData(new Guid(C3D.CS.CH(810)));
@@ -185,7 +185,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				// type the tool is bound to. The boundary tools below bind the same
 				// BoundaryElement to three different modes.
 				toolDetails.AttachToBaseObjectType(typeof(PsiDetailElement), 0);
-				m_plugInDetailsCategory.CategoryTools.Add(toolDetails);
+				this.categoryToolsData.CategoryTools.Add(toolDetails);
 
 				// Draw Section Toolbar
 				ToolsData toolDrawSectionToolbar = new ToolsData(new Guid(C3D.CS.CH(928)));
@@ -195,7 +195,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawSectionToolbar.ToolTipText = toolDrawSectionToolbar.ToolName;
 				toolDrawSectionToolbar.SubOrHowTools = new ToolsDataList();
 				toolDrawSectionToolbar.AttachToBaseObjectType(typeof(SuperElementRect), (int)DRAWING_MODE.DEFAULTMODE);
-				int iIndexDrawSectionToolbar = m_plugInDetailsCategory.CategoryTools.Add(toolDrawSectionToolbar);
+				int iIndexDrawSectionToolbar = this.categoryToolsData.CategoryTools.Add(toolDrawSectionToolbar);
 
 				// Draw 2D-Rectangle
 				ToolsData toolDrawRect2D = new ToolsData(new Guid(C3D.CS.CH(1036)));
@@ -214,7 +214,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawPolynomial.ToolTipText = toolDrawPolynomial.ToolName;
 				toolDrawPolynomial.SubOrHowTools = new ToolsDataList();
 				toolDrawPolynomial.AttachToBaseObjectType(typeof(SuperElementPoly), (int)DRAWING_MODE.DEFAULTMODE);
-				int iIndexDrawSectionPolyToolbar = m_plugInDetailsCategory.CategoryTools.Add(toolDrawPolynomial);
+				int iIndexDrawSectionPolyToolbar = this.categoryToolsData.CategoryTools.Add(toolDrawPolynomial);
 
 				// Draw 2D-Polygon
 				ToolsData toolDrawPoly2D = new ToolsData(new Guid(C3D.CS.CH(1260)));
@@ -233,7 +233,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawCrossSectionToolbar.ToolTipText = toolDrawCrossSectionToolbar.ToolName;
 				toolDrawCrossSectionToolbar.SubOrHowTools = new ToolsDataList();
 				toolDrawCrossSectionToolbar.AttachToBaseObjectType(typeof(SuperCrossSecElement), (int)DRAWING_MODE.DEFAULTMODE);
-				m_plugInDetailsCategory.CategoryTools.Add(toolDrawCrossSectionToolbar);
+				this.categoryToolsData.CategoryTools.Add(toolDrawCrossSectionToolbar);
 
 				// Draw 2D-Polygon-CrossSection
 				ToolsData toolDrawCrossSec2D = new ToolsData(new Guid(C3D.CS.CH(1492)));
@@ -254,7 +254,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawHeatSourceToolbar.ToolTipText = toolDrawHeatSourceToolbar.ToolName;
 				toolDrawHeatSourceToolbar.SubOrHowTools = new ToolsDataList();
 				toolDrawHeatSourceToolbar.AttachToBaseObjectType(typeof(HeatSourceElement), (int)DRAWING_MODE.DEFAULTMODE);
-				m_plugInDetailsCategory.CategoryTools.Add(toolDrawHeatSourceToolbar);
+				this.categoryToolsData.CategoryTools.Add(toolDrawHeatSourceToolbar);
 
 				// Draw 2D-Rectangle
 				ToolsData toolDrawHeatSourceRect2D = new ToolsData(new Guid(C3D.CS.CH(1679)));
@@ -275,7 +275,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				// Internal boundaries use DEFAULTMODE. External and free boundaries use their own
 				// modes.
 				toolDrawBoundary.AttachToBaseObjectType(typeof(BoundaryElement), (int)DRAWING_MODE.DEFAULTMODE);
-				int iIndexDrawBoundaryToolbar = m_plugInDetailsCategory.CategoryTools.Add(toolDrawBoundary);
+				int iIndexDrawBoundaryToolbar = this.categoryToolsData.CategoryTools.Add(toolDrawBoundary);
 
 				ToolsData toolDrawBoundaryPolylineInside = new ToolsData(new Guid(C3D.CS.CH(1911)));
 				toolDrawBoundaryPolylineInside.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -301,7 +301,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawBoundaryExternal.ToolTipText = toolDrawBoundaryExternal.ToolName;
 				toolDrawBoundaryExternal.SubOrHowTools = new ToolsDataList();
 				toolDrawBoundaryExternal.AttachToBaseObjectType(typeof(BoundaryElement), (int)DRAWING_MODE.DEFAULTMODE_EXTERN);
-				int iIndexDrawBoundaryExternalToolbar = m_plugInDetailsCategory.CategoryTools.Add(toolDrawBoundaryExternal);
+				int iIndexDrawBoundaryExternalToolbar = this.categoryToolsData.CategoryTools.Add(toolDrawBoundaryExternal);
 
 				ToolsData toolDrawBoundaryPolylineExternal = new ToolsData(new Guid(C3D.CS.CH(2261)));
 				toolDrawBoundaryPolylineExternal.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -327,7 +327,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawBoundaryFree.ToolTipText = toolDrawBoundaryFree.ToolName;
 				toolDrawBoundaryFree.SubOrHowTools = new ToolsDataList();
 				toolDrawBoundaryFree.AttachToBaseObjectType(typeof(BoundaryElement), (int)DRAWING_MODE.DEFAULTMODE_FREE);
-				int iIndexDrawBoundaryFreeToolbar = m_plugInDetailsCategory.CategoryTools.Add(toolDrawBoundaryFree);
+				int iIndexDrawBoundaryFreeToolbar = this.categoryToolsData.CategoryTools.Add(toolDrawBoundaryFree);
 
 				ToolsData toolDrawBoundaryPolylineFree = new ToolsData(new Guid(C3D.CS.CH(2531)));
 				toolDrawBoundaryPolylineFree.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -353,7 +353,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawUValueSectionToolbar.ToolTipText = toolDrawUValueSectionToolbar.ToolName;
 				toolDrawUValueSectionToolbar.SubOrHowTools = new ToolsDataList();
 				toolDrawUValueSectionToolbar.AttachToBaseObjectType(typeof(UValueSectionElement), (int)DRAWING_MODE.DEFAULTMODE);
-				int iIndexDrawUValueSectToolbar = m_plugInDetailsCategory.CategoryTools.Add(toolDrawUValueSectionToolbar);
+				int iIndexDrawUValueSectToolbar = this.categoryToolsData.CategoryTools.Add(toolDrawUValueSectionToolbar);
 
 				// Draw 2D-Rectangle U-Value-Section
 				ToolsData toolDrawUValueSectionRect2D = new ToolsData(new Guid(C3D.CS.CH(2809)));
@@ -391,7 +391,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolBuildNewModel.ToolImageIndex = imgIndexBuildNewDetailedModel;
 				toolBuildNewModel.ToolClickHandler = new ToolClickEventHandler(this.plugInMenuEntry_Click);
 				toolBuildNewModel.AttachToBaseObjectType(typeof(PsiDetailElement), 0);
-				int iIndexBuildNewModel = m_plugInDetailsCategory.CategoryTools.Add(toolBuildNewModel);
+				int iIndexBuildNewModel = this.categoryToolsData.CategoryTools.Add(toolBuildNewModel);
 
 				// Create a mirrored detailed model
 				ToolsData toolBuildDetailModelMirrored = new ToolsData(new Guid(C3D.CS.CH(3039)));
@@ -401,7 +401,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolBuildDetailModelMirrored.ToolImageIndex = imgIndexBuildNewDetailedModelMirrored;
 				toolBuildDetailModelMirrored.ToolClickHandler = new ToolClickEventHandler(this.plugInMenuEntryMirrored_Click);
 				toolBuildDetailModelMirrored.AttachToBaseObjectType(typeof(PsiDetailElement), 0);
-				m_plugInDetailsCategory.CategoryTools.Add(toolBuildDetailModelMirrored);
+				this.categoryToolsData.CategoryTools.Add(toolBuildDetailModelMirrored);
 
 				// Draw TemperatureLabel Toolbar
 				ToolsData toolDrawTemperatureToolbar = new ToolsData(new Guid(C3D.CS.CH(3155)));
@@ -411,7 +411,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawTemperatureToolbar.ToolTipText = toolDrawTemperatureToolbar.ToolName;
 				toolDrawTemperatureToolbar.SubOrHowTools = new ToolsDataList();
 				toolDrawTemperatureToolbar.AttachToBaseObjectType(typeof(TemperatureLabel), (int)DRAWING_MODE.DEFAULTMODE);
-				int iDrawTemperatureLabelToolbar = m_plugInDetailsCategory.CategoryTools.Add(toolDrawTemperatureToolbar);
+				int iDrawTemperatureLabelToolbar = this.categoryToolsData.CategoryTools.Add(toolDrawTemperatureToolbar);
 
 				ToolsData toolDrawTemperatureText = new ToolsData(new Guid(C3D.CS.CH(3285)));
 				toolDrawTemperatureText.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -429,7 +429,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolPrintTemplates.ToolImageIndex = imgIndexPrintTemplateSelect;
 				toolPrintTemplates.SubOrHowTools = new ToolsDataList();
 				toolPrintTemplates.AttachToBaseObjectType(typeof(PsiPrintBoxElement), (int)DRAWING_MODE.DEFAULTMODE);
-				m_plugInDetailsCategory.CategoryTools.Add(toolPrintTemplates);
+				this.categoryToolsData.CategoryTools.Add(toolPrintTemplates);
 
 				// Add Text-Cells
 				ToolsData toolPrintTemplatesText = new ToolsData(new Guid(C3D.CS.CH(3527)));
@@ -447,7 +447,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolColorbar.ToolTipText = toolColorbar.ToolName;
 				toolColorbar.ToolImageIndex = imgIndexColorbarTB;
 				toolColorbar.SubOrHowTools = new ToolsDataList();
-				m_plugInDetailsCategory.CategoryTools.Add(toolColorbar);
+				this.categoryToolsData.CategoryTools.Add(toolColorbar);
 
 				// Draw Colorbar
 				m_toolDrawColorbar = new ToolsData(new Guid(C3D.CS.CH(3741)));
@@ -619,7 +619,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolPlanView.ToolTipText = toolPlanView.ToolName;
 				toolPlanView.ToolImageIndex = imgIndexBuildNewDetailedModelModel;
 				toolPlanView.ToolClickHandler = null;
-				int iIndexInRoomPrint = m_plugInDetailsCategory.CategoryTools.Add(toolPlanView);
+				int iIndexInRoomPrint = this.categoryToolsData.CategoryTools.Add(toolPlanView);
 
 				// The local variables are reused here for new objects. From this point, the
 				// toolbar instances above can no longer be reached through these names.
@@ -629,7 +629,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolRenderMesh.ToolTipText = toolRenderMesh.ToolName;
 				toolRenderMesh.ToolImageIndex = imgIndexMeshTemperaturePlot;
 				toolRenderMesh.ToolClickHandler = new ToolClickEventHandler(RenderFEMMesh);
-				int iIndexRenderFEMMesh = m_plugInDetailsCategory.CategoryTools.Add(toolRenderMesh);
+				int iIndexRenderFEMMesh = this.categoryToolsData.CategoryTools.Add(toolRenderMesh);
 
 				toolRenderTemperatureMapMesh = new ToolsData(new Guid(C3D.CS.CH(5236)));
 				toolRenderTemperatureMapMesh.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -637,7 +637,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolRenderTemperatureMapMesh.ToolTipText = toolRenderTemperatureMapMesh.ToolName;
 				toolRenderTemperatureMapMesh.ToolImageIndex = imgIndexTemperaturePlot;
 				toolRenderTemperatureMapMesh.ToolClickHandler = new ToolClickEventHandler(RenderTemperatureMap);
-				int iIndexRenderTemperatureMap = m_plugInDetailsCategory.CategoryTools.Add(toolRenderTemperatureMapMesh);
+				int iIndexRenderTemperatureMap = this.categoryToolsData.CategoryTools.Add(toolRenderTemperatureMapMesh);
 
 				toolRenderHeatflowColorbar = new ToolsData(new Guid(C3D.CS.CH(5313)));
 				toolRenderHeatflowColorbar.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -645,7 +645,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolRenderHeatflowColorbar.ToolTipText = toolRenderHeatflowColorbar.ToolName;
 				toolRenderHeatflowColorbar.ToolImageIndex = imgIndexHeatflowColorbar;
 				toolRenderHeatflowColorbar.ToolClickHandler = new ToolClickEventHandler(RenderHeat);
-				int iIndexRenderHeat = m_plugInDetailsCategory.CategoryTools.Add(toolRenderHeatflowColorbar);
+				int iIndexRenderHeat = this.categoryToolsData.CategoryTools.Add(toolRenderHeatflowColorbar);
 
 				toolRenderHorizAverageValue = new ToolsData(new Guid(C3D.CS.CH(5390)));
 				toolRenderHorizAverageValue.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -653,7 +653,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolRenderHorizAverageValue.ToolTipText = toolRenderHorizAverageValue.ToolName;
 				toolRenderHorizAverageValue.ToolImageIndex = imgIndexRenderTool;
 				toolRenderHorizAverageValue.ToolClickHandler = new ToolClickEventHandler(renderHorizAverageValue);
-				int iIndexRenderHorizAverageValue = m_plugInDetailsCategory.CategoryTools.Add(toolRenderHorizAverageValue);
+				int iIndexRenderHorizAverageValue = this.categoryToolsData.CategoryTools.Add(toolRenderHorizAverageValue);
 
 				toolNewRenderValue = new ToolsData(new Guid(C3D.CS.CH(5467)));
 				toolNewRenderValue.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -661,7 +661,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolNewRenderValue.ToolTipText = toolNewRenderValue.ToolName;
 				toolNewRenderValue.ToolImageIndex = imgIndexRenderWordIconTool;
 				toolNewRenderValue.ToolClickHandler = new ToolClickEventHandler(SaveRenderValues);
-				int iIndexSaveRenderValues = m_plugInDetailsCategory.CategoryTools.Add(toolNewRenderValue);
+				int iIndexSaveRenderValues = this.categoryToolsData.CategoryTools.Add(toolNewRenderValue);
 
 				// Applies the same rule to the category copies of the render tools created above.
 				switch (m_nProfessionalization)
@@ -867,7 +867,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				this.plugInHost.MenuAddEntry(plugInMenuEntry3);
 
 				// Register the category to Brivelin.
-				this.plugInHost.CategoryAddTools(m_plugInDetailsCategory);
+				this.plugInHost.CategoryAddTools(this.categoryToolsData);
 
 				// Add Psi template
 				ProjectStartCategorie psiStartCategorie = new ProjectStartCategorie(ResourceHelper.GetString(C3D.CS.CH(6482)), 20, true);
