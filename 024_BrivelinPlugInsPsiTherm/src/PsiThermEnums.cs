@@ -6,6 +6,18 @@ namespace Brivelin.PlugIns.PsiTherm
     FEM_Mesh = 0,
   }
 
+  /// <summary>
+  /// The sub-types the plug-in's draw tools attach to: the zones' and inside boundaries' default
+  /// (0), the outside and the free boundaries (their BoundaryType, the sub-type their properties
+  /// are kept under).
+  /// </summary>
+  public enum DRAWING_MODE
+  {
+    DEFAULTMODE = 0,
+    DEFAULTMODE_EXTERN = (int)BoundaryType.outside,
+    DEFAULTMODE_FREE = (int)BoundaryType.free,
+  }
+
   /// <summary>The length GetDescription of a module symbol cuts its text to: the whole text.</summary>
   public enum SymbolText
   {

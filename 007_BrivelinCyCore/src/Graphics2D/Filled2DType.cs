@@ -25,6 +25,8 @@ namespace Brivelin.CyCore.Graphics2D
 		TYPE2,
 		// names of another version 024 uses
 		NoFilling = None,
-		JisauberfuellteFlaechen = Poly
+		JisauberfuellteFlaechen = Poly,
+		// names of another version 024 uses
+		LINES_ONLY = None
 	}
 }
