@@ -1,5 +1,29 @@
 namespace Brivelin.PlugIns.PsiTherm
 {
+  /// <summary>The drawing modes of PsiDetailProperties.SetDrawingElementsModus the detail names: 0 shows the calculation region alone (with its mesh).</summary>
+  public enum ePsiThermDrawElementModus
+  {
+    FEM_Mesh = 0,
+  }
+
+  /// <summary>
+  /// The sub-types the plug-in's draw tools attach to: the zones' and inside boundaries' default
+  /// (0), the outside and the free boundaries (their BoundaryType, the sub-type their properties
+  /// are kept under).
+  /// </summary>
+  public enum DRAWING_MODE
+  {
+    DEFAULTMODE = 0,
+    DEFAULTMODE_EXTERN = (int)BoundaryType.outside,
+    DEFAULTMODE_FREE = (int)BoundaryType.free,
+  }
+
+  /// <summary>The length GetDescription of a module symbol cuts its text to: the whole text.</summary>
+  public enum SymbolText
+  {
+    fullWithUnits = int.MaxValue,
+  }
+
   public enum BoundaryType
   {
     inside = 0,
@@ -9,6 +33,10 @@ namespace Brivelin.PlugIns.PsiTherm
     earth = 4,
     insideFree = 5,
     outsideFree = 6,
+    // names of another version the legend and boundary page read, added at the end
+    freeFloor = 7,
+    freeCeiling = 8,
+    earthUnsteadywise = 9
   }
 
   public enum eCalculationType
@@ -42,6 +70,8 @@ namespace Brivelin.PlugIns.PsiTherm
   {
     psiTherm = 0,
     psiTherm_Module = 1,
+    // name of another version the detail's calculation reads
+    simple = 2,
   }
 
   public enum eTypeOfClimateData

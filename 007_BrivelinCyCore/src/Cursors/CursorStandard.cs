@@ -23,7 +23,16 @@ namespace Brivelin.CyCore.Cursors
             CrossWire,
             RubberLine,
             RubberArrow,
-            Rectangle
+            Rectangle,
+            // names of another version 024 uses
+            Select = CrossWire,
+            MeasureRuler = RubberLine,
+            polyLineToCursor = RubberLine,
+            Polygon = RubberLine,
+            MoveObject = RubberArrow,
+            Paint,
+            // names of another version 024 uses
+            Cross = CrossWire
         }
 
         protected CursorType cursorType;

@@ -14,6 +14,19 @@ namespace Brivelin.CyCore.Graphics2D
 		// names of another version 010 uses
 		Polygon = Poly,
 		RECTANGLE = Rect,
-		Rectangle = Rect
+		Rectangle = Rect,
+		// name of another version 024's detail uses for its filled zones
+		fill = Poly,
+		// names of another version 024 uses
+		Solid = Poly,
+		SolidColor = Poly,
+		SolidFill = Poly,
+		FilledAndStroked = Poly,
+		TYPE2,
+		// names of another version 024 uses
+		NoFilling = None,
+		JisauberfuellteFlaechen = Poly,
+		// names of another version 024 uses
+		LINES_ONLY = None
 	}
 }

@@ -12,6 +12,11 @@ namespace Brivelin.CyCore.Measurement
 		Height1,
 		Height2,
     CumulativeAuto,
-    CumulativeNPoints
+    CumulativeNPoints,
+		// names of another version 024 uses
+		Distance = Single,
+		Length = Single,
+		// names of another version 024 uses
+		Chain = CumulativeNPoints
     }
 }

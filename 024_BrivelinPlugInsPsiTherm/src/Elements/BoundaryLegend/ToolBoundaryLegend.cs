@@ -22,6 +22,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
     using PlugIns.PsiTherm.Elements.BoundaryLegend;
     using Brivelin.PrilaZo;
     using Brivelin.CyCore.Cursors;
+    using ResourceHelper = Brivelin.PlugIns.PsiTherm.ResourceHelper;
     using Application = Brivelin.CyCore.Application;
 
     /// <summary>
@@ -237,7 +238,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
             BaseObjectCollList GrenzenCol = new BaseObjectCollList();
             BaseObjectCollList GrenzElemente = new BaseObjectCollList();
 
-            PsiDetailElement.OL(psiDet.Foil.BaseObjectList, GrenzenCol, GrenzElemente);
+            PsiDetailElement.SplitObjects(psiDet.Foil.BaseObjectList, GrenzenCol, GrenzElemente);
 
             foreach (BoundaryElement Gl in GrenzElemente)
                 res.Add(Gl);

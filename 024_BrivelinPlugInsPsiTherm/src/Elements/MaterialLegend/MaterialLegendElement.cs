@@ -14,18 +14,12 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
     using CyCore.Text;
     using CyMath;
     using CyMath.Collections;
-    using CyMath.Geo2D.Boolean;
     using CyMath.Geo3D;
     using CyMath.Geo2D;
-    using CyMath.Extensions;
     using CyGUI.Base;
     using CyCore.V2D;
     using CyGUI.Drawing;
     using CyGUI.Controls;
-    using CyAEC.Calculation;
-    using CyAEC.Construction;
-    using CyAEC.Construction.Collections;
-    using CyAEC.Data;
     using CyAEC.Elements;
     using Brivelin.PrilaZo;
 
@@ -34,6 +28,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
 
     using Brivelin.PlugIns.PsiTherm.Printout;
     using Brivelin.PlugIns.PsiTherm.Utils;
+    using ResourceHelper = Brivelin.PlugIns.PsiTherm.ResourceHelper;
 
     [Serializable]
     public class MaterialLegendElement : AECElement, IToggleOffsetProvider, ICloneable, ISerializable, IPsiThermElement
@@ -212,7 +207,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
             // is where GetColumnWidths places the headings.
             Vector2 pStart = new Vector2(this.Pos.x - dBoxWidth, this.Pos.y + matParams.Height * 0.5 - (double)(matParams.ColumnHeaderSize));
 
-            PsiDetailElement materialLegendPG = MaterialLegend.PsiDetailElement.Find(this.Foil as BFoil);
+            PsiDetailElement materialLegendPG = PsiDetailElement.Find(this.Foil as BFoil);
             if (materialLegendPG == null)
             {
                 // Without a detail element, or without materials, only the column headings are
@@ -411,7 +406,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
             base.OnReconstructReferences();
             // Serialized data does not hold the parent link. It is rebuilt from the first detail
             // element found on the same foil.
-            this.ParentObj = MaterialLegend.PsiDetailElement.Find(this.Foil as BFoil);
+            this.ParentObj = PsiDetailElement.Find(this.Foil as BFoil);
         }
         #endregion
 
