@@ -8,13 +8,16 @@
  * file layer made, so the FIFO is opened through Mono's File.Open (the embedding API), and the
  * stream leaves its handle to ManagedPipe, which alone closes it. The server
  * end is opened for reading and writing, so it opens at once and reads wait for the next client's
- * line, as ConnectNamedPipe waits for the next client. RtlMoveMemory copies memory. Calls not
+ * line, as ConnectNamedPipe waits for the next client. RtlMoveMemory copies memory. A critical section (025's render lock) is a
+ * recursive mutex, kept behind the structure's first field. Calls not
  * here fail as before
  * (EntryPointNotFoundException).
  */
 #define _GNU_SOURCE
 #include <dlfcn.h>
 #include <errno.h>
+#include <pthread.h>
+#include <stdlib.h>
 #include <stdint.h>
 #include <string.h>
 #include <sys/stat.h>
@@ -124,4 +127,24 @@ void RtlMoveMemory(void *dest, const void *src, int size)
 {
 	if (dest != NULL && src != NULL && size > 0)
 		memmove(dest, src, (size_t)size);
+}
+
+/* Critical sections: a recursive pthread mutex, its pointer kept in the first field (DebugInfo). */
+void InitializeCriticalSection(pthread_mutex_t **section)
+{
+	pthread_mutexattr_t attr;
+	pthread_mutex_t *mutex = malloc(sizeof *mutex);
+	pthread_mutexattr_init(&attr);
+	pthread_mutexattr_settype(&attr, PTHREAD_MUTEX_RECURSIVE);
+	pthread_mutex_init(mutex, &attr);
+	pthread_mutexattr_destroy(&attr);
+	*section = mutex;
+}
+void EnterCriticalSection(pthread_mutex_t **section) { pthread_mutex_lock(*section); }
+void LeaveCriticalSection(pthread_mutex_t **section) { pthread_mutex_unlock(*section); }
+void DeleteCriticalSection(pthread_mutex_t **section)
+{
+	pthread_mutex_destroy(*section);
+	free(*section);
+	*section = NULL;
 }

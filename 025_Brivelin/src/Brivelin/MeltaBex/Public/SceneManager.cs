@@ -1765,6 +1765,10 @@ namespace Brivelin.MeltaBex.Public
 				IOManager.IORegistry[CyFileType.Object].Writers.Add(new CYGObjectWriter());
 
 				_rendererFactories.Add(new A.RendererFactory());
+				// The renderers 007 asks for by name: its 3D view's (an outside plug-in, here a stand-in)
+				// and the software ray tracer A.FC for its saved view points.
+				_rendererFactories.Add(new Brivelin.MeltaBex.Renderer.NamedRendererFactory("CyRenderingVRay", f => new Brivelin.MeltaBex.Renderer.VRayRendererStandIn(f)));
+				_rendererFactories.Add(new Brivelin.MeltaBex.Renderer.NamedRendererFactory("RENDERER_VECTOR", f => new A.FC(f)));
 
 				// Runs last so a failure here leaves _initialized false after the registrations
 				// above are done.
