@@ -263,6 +263,9 @@ namespace Brivelin.CyApp
 			PopupMenuTool background = Popup(5779, null);
 			Add(background, State(5808, false), State(5827, false), State(5852, true), State(5867, false),
 				State(5890, false), State(5917, false));
+			// one display mode and one background at a time: each group is an option set under its menu's key
+			foreach (int id in new[] { 5610, 5627, 5652, 5685, 5702 }) State(id, false).OptionSetKey = display.Key;
+			foreach (int id in new[] { 5808, 5827, 5852, 5867, 5890, 5917 }) State(id, false).OptionSetKey = background.Key;
 			this.ck = new ComboBoxTool(Util.CAMERA_VIEW_ID);
 			this.ck.SharedProps.Caption = ResourceHelper.GetString(Util.CAMERA_VIEW_ID);
 			this.ck.SharedProps.ToolTipText = ResourceHelper.GetString(Util.CAMERA_VIEW_ID);
