@@ -26,11 +26,13 @@ namespace Brivelin.CyApp
 	{
 		#region Toolbar and tool keys
 
-		// The constructor's lookups. The main, graphic and 3D toolbars meet ToolbarRemoveTool's and
+		// The constructor's lookups. The main and 3D toolbars meet ToolbarRemoveTool's and
 		// ToolbarEnableTool's lookups through the same table (Str.Res); the rest stand in with
-		// each member's own name.
+		// each member's own name. The modification toolbar (cb) and its category menu (cf) carry
+		// the keys _bypass_this compares (MR.L(9112), MR.L(9137)), so its Str.Res(8111) lookup
+		// (GraphicToolList, which no file passes) finds no toolbar.
 		private static readonly string cTOOLBARNAME_MAIN = Str.Res(8094);
-		private static readonly string cTOOLBARNAME_GRAPHIC = Str.Res(8111);
+		private static readonly string cTOOLBARNAME_GRAPHIC = A.MR.L(9112);
 		private static readonly string cTOOLBARNAME_3D = Str.Res(8124);
 		private const string cTOOLBARNAME_MENU = "cTOOLBARNAME_MENU";
 		private const string cTOOLBARNAME_WIZARD = "cTOOLBARNAME_WIZARD";
@@ -47,7 +49,7 @@ namespace Brivelin.CyApp
 		private const string cTOOLNAME_SNAP_POPUP_MENU = "cTOOLNAME_SNAP_POPUP_MENU";
 		private const string cTOOLNAME_PROP_COMBOBOX = "cTOOLNAME_PROP_COMBOBOX";
 		private const string cTOOLNAME_SCHEMA_OPERATION_POPUP_MENU = "cTOOLNAME_SCHEMA_OPERATION_POPUP_MENU";
-		private const string cTOOLNAME_FOIL_MENU = "cTOOLNAME_FOIL_MENU";
+		private static readonly string cTOOLNAME_FOIL_MENU = A.MR.L(9137);
 		private const string cTOOLNAME_SINGLE_VIEW = "cTOOLNAME_SINGLE_VIEW";
 
 		// The keys UpdateUI keeps usable without a document: the tools ExecuteToolCommand
@@ -82,11 +84,11 @@ namespace Brivelin.CyApp
 		private UltraToolbar bx;	// tools of the selected category
 		private UltraToolbar bz;	// main: new, open, save, print, edit, zoom and the sub-tools
 		private UltraToolbar ca;	// categories
-		private UltraToolbar cb;	// graphic tools (modification tools)
+		private UltraToolbar cb;	// modification tools: their category menu cf, then the tools
 		private UltraToolbar cc;	// plug-in menus
 		private StateButtonTool cd;	// single view
 		private PopupMenuTool ce;	// category chooser
-		private PopupMenuTool cf;	// foils
+		private PopupMenuTool cf;	// modification categories
 		private ComboBoxTool ck;	// saved viewpoints
 
 		// State
@@ -123,14 +125,15 @@ namespace Brivelin.CyApp
 		private string bc { get { return mEditedDocumentAuxFilename; } set { mEditedDocumentAuxFilename = value; } }
 		private Brivelin.CyCore.Printing.PrintDocument bk { get { return mPrintDocument; } }
 
-		// The names MDIParent.7.cs's click handlers use: the category chooser, the toolbar of the
-		// menu entry handlers' popups (_menuEntryHandlers, whose popups are plug-in menus: the
-		// plug-in menus toolbar; _bypass_this0 takes every click on that toolbar's own buttons,
-		// so it is not bx, whose plug-in tools reach their handlers), the plug-in menus toolbar,
-		// and the plug-in entries they look up (filled by no file).
-		private PopupMenuTool m_popupMenuTool { get { return ce; } }
+		// The names MDIParent.7.cs's click handlers use: the modification category menu and its
+		// toolbar (_bypass_this: the checked category's tools), the toolbar of the menu entry
+		// handlers' popups (_menuEntryHandlers, whose popups are plug-in menus: the plug-in menus
+		// toolbar; _bypass_this0 takes every click on that toolbar's own buttons, so it is not bx,
+		// whose plug-in tools reach their handlers), and the plug-in entries they look up (filled
+		// by no file).
+		private PopupMenuTool m_popupMenuTool { get { return cf; } }
 		private UltraToolbar m_ultraToolbarTools { get { return cc; } }
-		private UltraToolbar m_ultraToolbarMenus { get { return cc; } }
+		private UltraToolbar m_ultraToolbarMenus { get { return cb; } }
 		private readonly List<KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>>> _toolsHandlers = new List<KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>>>();
 		private readonly List<FormExecutionV1> _menuEntryHandlers = new List<FormExecutionV1>();
 		// the tools ToolbarAddTool and MenuebarAddTool placed, by key (AddToolToCollection fills bf)
@@ -322,7 +325,8 @@ namespace Brivelin.CyApp
 			this.cf = new PopupMenuTool(cTOOLNAME_FOIL_MENU);
 			this.cf.SharedProps.Caption = ResourceHelper.GetString(cTOOLNAME_FOIL_MENU);
 			this.MainToolbarsManager.Tools.Add(this.cf);
-			Add(this.bx, this.ce, this.cf);	// ca holds only the category tools (their keys are Guids, UpdateUI selects its first)
+			Add(this.bx, this.ce);	// ca holds only the category tools (their keys are Guids, UpdateUI selects its first)
+			Add(this.cb, this.cf);	// first on cb, which _HideLastItemThatInsterted2 keeps shown
 
 			this.MainToolbarsManager.ToolClick += new Infragistics.Win.UltraWinToolbars.ToolClickEventHandler(this.OnToolbarToolClick);
 			this.MainToolbarsManager.BeforeToolbarListDropdown += new BeforeToolbarListDropdownEventHandler(this.OnBeforeToolbarListDropdown);
