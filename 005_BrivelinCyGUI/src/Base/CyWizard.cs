@@ -509,6 +509,20 @@ namespace Brivelin.CyGUI.Base
 			// not come from the user, such as a close by Windows or by the owner. A plain Closing
 			// call without FormClosingEventArgs passes through.
 			FormClosingEventArgs fcea = e as FormClosingEventArgs;
+			// Mono closes a modal dialog as soon as a button sets its DialogResult (as a user's
+			// close), before the button's Click handler: Next before the last page stays open (its
+			// Click turns the page); else the dialog's own result is taken, as the Click would.
+			if (!this.userClosing && this.Modal && this.DialogResult != DialogResult.None && finDlgEvtArgs != null)
+			{
+				if (this.DialogResult == DialogResult.OK && !this.OnLastPage)
+				{
+					e.Cancel = true;
+					return;
+				}
+				finDlgEvtArgs.Cancel = false;
+				finDlgEvtArgs.Result = this.DialogResult;
+				this.userClosing = true;
+			}
 			if (!this.userClosing)
 			{
 				if (fcea != null)
