@@ -123,5 +123,21 @@ namespace Brivelin.CyApp.Tests
                 .SelectMany(f => f.BaseObjectList.Cast<object>()).OfType<BaseLine>().Count());
             Assert.True(Application.DocManager.CloseDocument(null, doc));
         }
+
+        [Fact]
+        public void TheModificationCategoryShowsItsWizardsAndTheSelectWizardOpens()
+        {
+            IView view;
+            Document doc = NewDocument(out view);
+            string select = Brivelin.CyCore.ResourceHelper.GetGuid("IDM_SELECT_WIZARD").ToString();
+            app.Boxes.Texts.Clear();
+
+            app.Click(Brivelin.CyCore.ResourceHelper.GetString("StringModification"));
+            Assert.Empty(app.Boxes.Texts);
+            Assert.Equal(Infragistics.Win.DefaultableBoolean.True, app.Toolbars.Toolbars[AppFixture.Key(9112)].Tools[select].InstanceProps.Visible);
+            app.Click(select);
+            Assert.Contains(Brivelin.CyCore.ResourceHelper.GetString("String.CyCore.Editing.Wizards.SelectWizard.SelectObject"), app.Boxes.Texts);
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
+        }
     }
 }
