@@ -365,7 +365,7 @@ namespace Brivelin.CyApp
                     }
                     this.au.Add(menuEntry.Key, menuEntry);
 
-                    PopupMenuTool tempTool = this.bt.Tools[MyResources.GetString("MDIParentForm_ToolBase_FILE")] as PopupMenuTool;
+                    PopupMenuTool tempTool = this.bt.Tools[A.MR.L(9215)] as PopupMenuTool;	// the File menu, keyed as the designer makes it
                     if (tempTool != null && ((int)menuEntry.SubCategory) == 110)
                     {
                         PopupMenuTool importTool = tempTool.Tools[MyResources.GetString("MDIParent_Import")] as PopupMenuTool;
@@ -675,6 +675,10 @@ namespace Brivelin.CyApp
                 else if (toolBar == ApplicationToolbars.IntervalToolBar)
                 {
                     toolbar = MainToolbarsManager.Toolbars[MyResources.GetString("MDIParentForm_MainMDI_Construct_Toolbar_Interval")];
+                }
+                else if (toolBar == ApplicationToolbars.Window)
+                {
+                    toolbar = bv;	// the window toolbar (the core's graphics and perspective view tools)
                 }
                 if (toolbar == null)
                 {

@@ -133,7 +133,8 @@ namespace Brivelin.CyApp
 		private UltraToolbar m_ultraToolbarMenus { get { return cc; } }
 		private readonly List<KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>>> _toolsHandlers = new List<KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>>>();
 		private readonly List<FormExecutionV1> _menuEntryHandlers = new List<FormExecutionV1>();
-		private readonly Dictionary<string, ToolsData> _toolsEntriesByToolID = new Dictionary<string, ToolsData>();
+		// the tools ToolbarAddTool and MenuebarAddTool placed, by key (AddToolToCollection fills bf)
+		private List<KeyValuePair<string, ToolsData>> _toolsEntriesByToolID { get { return bf; } }
 		private Brivelin.CyCore.Collections.StringObjectDictionary m_contextMenus;
 		private Brivelin.CyCore.Collections.StringObjectDictionary m_contextSelectMenus;
 		private Brivelin.CyCore.Collections.StringObjectDictionary m_pluginsMenus;
@@ -209,7 +210,12 @@ namespace Brivelin.CyApp
 			// File
 			PopupMenuTool file = Popup(9215, this.bt);
 			Add(file, Button(6048), Button(6039), Button(9242), Button(9262), Button(9251), Button(9275));
-			Add(file, Button(9290));
+			Add(file, Button(9290), Button(11860));	// view as picture: a 2D view's bitmap, a 3D view's render (not on the 3D toolbar, which a 2D view disables)
+			// the plug-ins' import entries go into this pop-up (AddPlugInMenuEntry looks it up by the same name)
+			PopupMenuTool import = new PopupMenuTool(MyResources.GetString("MDIParent_Import"));
+			import.SharedProps.Caption = ResourceHelper.GetString(import.Key);
+			this.MainToolbarsManager.Tools.Add(import);
+			Add(file, import);
 			PopupMenuTool print = Popup(7732, null);
 			Add(print, Button(9352), Button(9363));
 			Add(file, print);
@@ -268,7 +274,7 @@ namespace Brivelin.CyApp
 			this.ck.ValueList = new ValueList();
 			this.MainToolbarsManager.Tools.Add(this.ck);
 			Add(this.bw, display, State(5731, false), State(5750, true), background, this.ck, Button(11783),
-				Button(11883), Button(11812), Button(11829), Button(11860), Button(11920), Button(11951), Button(11980));
+				Button(11883), Button(11812), Button(11829), Button(11920), Button(11951), Button(11980));
 
 			// Window
 			PopupMenuTool window = Popup(9804, this.bt);

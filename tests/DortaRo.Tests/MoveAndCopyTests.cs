@@ -36,6 +36,7 @@ namespace DortaRo.Tests
             Application.Initialize();
             Application.RegisterCoreBaseObjectTypes();
             Application.RegisterCoreBaseProperties();
+            Brivelin.MeltaBex.Public.SceneManager.StartupInitialize();
             Application.MDIParent = Host;
             // the scene started as the main window does (its node factories registered)
             Brivelin.MeltaBex.Public.SceneManager.StartupInitialize();
