@@ -193,5 +193,39 @@ namespace Brivelin.PlugIns.PsiTherm3D
             if (CategorieData != null)
                 CategorieData.CategoryAndToolsImageList = CategorieImageList;
         }
+
+        /// <summary>
+        /// Called first in Initialize ("generate our Category"). The category itself, CategorieData
+        /// with its groups and tools, is built further down in Initialize after the licence check and
+        /// the registrations its tools attach to (024 calls Init() in the same place and builds its
+        /// category inline too). Here the category starts anew: no category yet, and the detail and
+        /// print tool lists the view-dependent pass reads start empty.
+        /// </summary>
+        private void CreationCategorie()
+        {
+            CategorieData = null;
+            DetailToolsList.Clear();
+            PrintToolsList.Clear();
+        }
+
+        /// <summary>
+        /// Called in Initialize before the boundary table is loaded ("during start of application
+        /// open a table file"; 024's twin in the same place is CheckDirectoriesAndPath). Checks the
+        /// path of the table file Boundary4108Table3D.LoadFromXML opens, by the same rule (data\PsiVal.xml
+        /// beside the program, in the culture folder for cultures other than de-DE), and logs it;
+        /// the message for a missing file stays with LoadFromXML.
+        /// </summary>
+        private void CallOpeningOFBoundaryProject()
+        {
+            string dir = System.IO.Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath);
+            string cn = System.Windows.Forms.Application.CurrentCulture.Name;
+            if (cn != "de-DE")
+                dir = System.IO.Path.Combine(dir, cn);
+            string fn = System.IO.Path.Combine(dir, @"data\PsiVal.xml");
+            if (System.IO.File.Exists(fn))
+                Logging.Log(this, fn, LoggingType.Information);
+            else
+                Logging.Log(this, fn, LoggingType.Warning);
+        }
     }
 }

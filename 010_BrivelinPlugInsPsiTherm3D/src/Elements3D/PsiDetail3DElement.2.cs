@@ -532,6 +532,23 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 				return false;
 			return mesh3D.WriteMeshToFiles(dataMacroMesh, parabolic);
 		}
+
+		/// <summary>
+		/// The model step PsiTherm3D.CalculateHeatFlow runs after the mesh and boundary files are
+		/// written and before the heat flow (its result unchecked). Nothing in the sources says what
+		/// the model computes; this reports whether the detail's calculation model is ready: it has
+		/// its mesh and the solver's input files (GetResultFromNodalNetwork without the result file).
+		/// </summary>
+		public bool CalculateKbKepsModell()
+		{
+			if (mesh3D == null || dataMacroMesh == null)
+				return false;
+			string[] files = GetResultFromNodalNetwork(true);
+			for (int i = 0; i < files.Length - 1; i++)
+				if (!File.Exists(files[i]))
+					return false;
+			return true;
+		}
 		#endregion
 	}
 }
