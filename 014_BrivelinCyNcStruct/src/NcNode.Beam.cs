@@ -335,7 +335,13 @@ namespace Brivelin.CyNcStruct
                 node.MaterialID = matID;
                 node.Movements.Add(new NcMovementMatrix(matrix));
                 Vector3 dir = Vector3.Normalize(direction);
-                SolidSlab slab = new SolidSlab(node, name, null, null, null, null, new NcParaCollection(), new NcParaCollection());
+                // The slab's thickness and sweep are node parameters (the slab properties and element read and set
+                // them by these names), the solid's length and direction follow them.
+                node.Parameter.Set(new NcPara("Height", thickness, null));
+                node.Parameter.Set(new NcPara("SweepX", dir.x, null));
+                node.Parameter.Set(new NcPara("SweepY", dir.y, null));
+                node.Parameter.Set(new NcPara("SweepZ", dir.z, null));
+                SolidSlab slab = new SolidSlab(node, name, "&Height", "&SweepX", "&SweepY", "&SweepZ", new NcParaCollection(), new NcParaCollection());
                 slab.Parameter[0].mVal.dVal = thickness;
                 slab.Parameter[1].mVal.dVal = dir.x;
                 slab.Parameter[2].mVal.dVal = dir.y;
