@@ -3,9 +3,11 @@ using System.Linq;
 using Brivelin.CyCore;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
+using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore.Tests;
 using Brivelin.PrilaZo.IO;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;
+using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
 using Brivelin.PlugIns.PsiTherm3D.Forms;
 using Xunit;
@@ -13,18 +15,16 @@ using Application = Brivelin.CyCore.Application;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Tests
 {
-    /// <summary>
-    /// The mesh of a detail made as the plug-in's mesh tool makes it (GenerateMacroMesh: the mesh creator window runs
-    /// the generator; its closing message box is closed as a user would, then the window).
-    /// </summary>
-    public class MeshTests : IDisposable
+    /// <summary>The core started once with an MDI host, as the program does; message boxes are closed as a user would
+    /// (their texts kept), the mesh creator window once its closing box was closed.</summary>
+    public class MeshFixture : IDisposable
     {
         readonly TestHost host = new TestHost();
         readonly System.Windows.Forms.Timer closer = new System.Windows.Forms.Timer { Interval = 100 };
-        bool boxClosed;
-        string Boxes = "";
+        public bool boxClosed;
+        public string Boxes = "";
 
-        public MeshTests()
+        public MeshFixture()
         {
             closer.Tick += delegate
             {
@@ -53,16 +53,19 @@ namespace Brivelin.PlugIns.PsiTherm3D.Tests
             host.Close();
             host.Dispose();
         }
+    }
 
-        // A slab 0.3 thick (z 0 to 0.3, 1 x 1) of a material with lambda 1 in a detail: its mesh has nodes on both
-        // faces and none outside them.
-        [Fact]
-        public void MeshOfSlabHasNodesOnBothFaces()
+    /// <summary>
+    /// The mesh of a detail made as the plug-in's mesh tool makes it (GenerateMacroMesh: the mesh creator window runs
+    /// the generator) and the boundary file of the solver (FileOut, as CalculateHeatFlow writes it after the mesh).
+    /// </summary>
+    public class MeshTests : IClassFixture<MeshFixture>
+    {
+        readonly MeshFixture core;
+        public MeshTests(MeshFixture core) { this.core = core; }
+
+        static SuperSlabElement Slab(Document doc)
         {
-            Application.DocManager.NewDocument(false, null);
-            Document doc = (Document)Application.DocList[Application.DocList.Count - 1];
-            PsiDetail3DElement detail = new PsiDetail3DElement(doc, new PsiDetail3DProperties());
-
             SuperSlabProperties slabProps = new SuperSlabProperties(typeof(SuperSlabElement), 0, false);
             slabProps.Thickness = 0.3;
             Poly2 rect = new Poly2();
@@ -74,10 +77,22 @@ namespace Brivelin.PlugIns.PsiTherm3D.Tests
             SuperElement3DProperties superProps = new SuperElement3DProperties(typeof(SuperSlabElement), 0);
             superProps.Lambda = 1.0;
             slab.Properties.Add(superProps);
-            detail.AddChildElement(slab, false);
+            return slab;
+        }
 
-            boxClosed = false;
-            Assert.True(detail.GenerateMacroMesh(), Boxes);
+        // A slab 0.3 thick (z 0 to 0.3, 1 x 1) of a material with lambda 1 in a detail: its mesh has nodes on both
+        // faces and none outside them.
+        [Fact]
+        public void MeshOfSlabHasNodesOnBothFaces()
+        {
+            Application.DocManager.NewDocument(false, null);
+            Document doc = (Document)Application.DocList[Application.DocList.Count - 1];
+            PsiDetail3DElement detail = new PsiDetail3DElement(doc, new PsiDetail3DProperties());
+
+            detail.AddChildElement(Slab(doc), false);
+
+            core.boxClosed = false;
+            Assert.True(detail.GenerateMacroMesh(), core.Boxes);
 
             double min = double.MaxValue, max = double.MinValue;
             foreach (var node in detail.DataMacroMesh.coords)
@@ -87,6 +102,54 @@ namespace Brivelin.PlugIns.PsiTherm3D.Tests
             }
             Assert.Equal(0.0, min, 6);
             Assert.Equal(0.3, max, 6);
+        }
+
+        // The boundary slab's own constructor (the class is the plug-in's own, not public).
+        static AECElement BoundarySlab(Document doc, double z, BoundaryType type, int id, double temp, double rs)
+        {
+            BoundarySlabProperties props = new BoundarySlabProperties(typeof(BoundarySlabProperties).Assembly.GetType("Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys.BoundarySlabElement"), 0, false);
+            props.Thickness = 0.1;
+            BoundaryPropertries3D bound = new BoundaryPropertries3D(props.BaseObjectType, 0, type);
+            bound.Data.id = id;
+            bound.Data.psiTemp = temp;
+            bound.Data.psiRs = rs;
+            Poly2 rect = new Poly2();
+            rect.Points.Add(new Vector2(0, 0));
+            rect.Points.Add(new Vector2(1, 0));
+            rect.Points.Add(new Vector2(1, 1));
+            rect.Points.Add(new Vector2(0, 1));
+            Matrix34 at = Matrix34.Translation(0, 0, z);
+            AECElement slab = (AECElement)Activator.CreateInstance(props.BaseObjectType, doc, at, rect, props);
+            slab.Properties.Add(bound);
+            return slab;
+        }
+
+        // The slab between an inside boundary below it (20 °C, Rsi 0.13) and an outside one above (-5 °C, Rse 0.04):
+        // the boundary file FileOut writes holds the two sections with their coefficients and temperatures, and
+        // faces of the mesh on both.
+        [Fact]
+        public void BoundaryFileOfSlabBetweenBoundariesHoldsBothSectionsAndTheirFaces()
+        {
+            Application.DocManager.NewDocument(false, null);
+            Document doc = (Document)Application.DocList[Application.DocList.Count - 1];
+            PsiDetail3DProperties detailProps = new PsiDetail3DProperties();
+            detailProps.CalcType = ePsiTherm3DTypeOfCalculation.psiValue;
+            PsiDetail3DElement detail = new PsiDetail3DElement(doc, detailProps);
+            detail.AddChildElement(Slab(doc), false);
+            detail.AddChildElement(BoundarySlab(doc, -0.1, BoundaryType.inside, 1, 20.0, 0.13), false);
+            detail.AddChildElement(BoundarySlab(doc, 0.3, BoundaryType.outside, 2, -5.0, 0.04), false);
+            core.boxClosed = false;
+            Assert.True(detail.GenerateMacroMesh(), core.Boxes);
+
+            Assert.True(detail.FileOut(true));
+
+            string[] lines = System.IO.File.ReadAllLines(detail.psi60OutPath(true));
+            Assert.Equal("2", lines[0]);
+            Assert.Equal("1 3 " + (1 / 0.13).ToString(System.Globalization.CultureInfo.InvariantCulture) + " 20", lines[1]);
+            Assert.Equal("2 3 25 -5", lines[2]);
+            int faces = int.Parse(lines[3]);
+            Assert.Contains(lines.Skip(4).Take(faces), l => l.Split(' ')[1] == "1");
+            Assert.Contains(lines.Skip(4).Take(faces), l => l.Split(' ')[1] == "2");
         }
     }
 }
