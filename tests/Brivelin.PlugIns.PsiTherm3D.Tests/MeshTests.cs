@@ -16,7 +16,7 @@ using Application = Brivelin.CyCore.Application;
 namespace Brivelin.PlugIns.PsiTherm3D.Tests
 {
     /// <summary>The core started once with an MDI host, as the program does; message boxes are closed as a user would
-    /// (their texts kept), the mesh creator window once its closing box was closed.</summary>
+    /// (their texts kept), the mesh creator and calculation windows once their closing box was closed.</summary>
     public class MeshFixture : IDisposable
     {
         readonly TestHost host = new TestHost();
@@ -29,13 +29,13 @@ namespace Brivelin.PlugIns.PsiTherm3D.Tests
             closer.Tick += delegate
             {
                 foreach (System.Windows.Forms.Form form in System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().ToList())
-                    if (form.Modal && !(form is MeshCreatorControl))
+                    if (form.Modal && !(form is MeshCreatorControl || form is PsiTherm3DCalcProtocol))
                     {
                         boxClosed = true;
                         Boxes += form.Text + "|" + string.Join("|", form.Controls.Cast<System.Windows.Forms.Control>().Select(c => c.Text)) + ";";
                         form.DialogResult = System.Windows.Forms.DialogResult.OK;
                     }
-                    else if (form is MeshCreatorControl && boxClosed)
+                    else if ((form is MeshCreatorControl || form is PsiTherm3DCalcProtocol) && boxClosed)
                         form.DialogResult = System.Windows.Forms.DialogResult.OK;
             };
             closer.Start();
@@ -150,6 +150,23 @@ namespace Brivelin.PlugIns.PsiTherm3D.Tests
             int faces = int.Parse(lines[3]);
             Assert.Contains(lines.Skip(4).Take(faces), l => l.Split(' ')[1] == "1");
             Assert.Contains(lines.Skip(4).Take(faces), l => l.Split(' ')[1] == "2");
+        }
+
+        // The heat flow of a meshed detail whose solver files were never written: the solver reads nothing, the
+        // detail stays uncalculated.
+        [Fact]
+        public void HeatFlowWithoutSolverFilesLeavesDetailUncalculated()
+        {
+            Application.DocManager.NewDocument(false, null);
+            Document doc = (Document)Application.DocList[Application.DocList.Count - 1];
+            PsiDetail3DElement detail = new PsiDetail3DElement(doc, new PsiDetail3DProperties());
+            detail.AddChildElement(Slab(doc), false);
+            core.boxClosed = false;
+            Assert.True(detail.GenerateMacroMesh(), core.Boxes);
+
+            core.boxClosed = false;
+            Assert.False(detail.CalculateHeatFlow(false));
+            Assert.False(detail.IsCalculated());
         }
     }
 }
