@@ -231,6 +231,7 @@ namespace Brivelin.CyApp
 			// Edit
 			PopupMenuTool edit = Popup(9327, this.bt);
 			Add(edit, Button(6278), Button(6287), Button(9405), Button(9412), Button(9421), Button(9432));
+			Button(9432).SharedProps.Shortcut = Shortcut.Del;	// the Delete key (ExecuteToolCommand's branch keeps it from docked panes)
 			PopupMenuTool modify = Popup(7643, null);
 			Add(modify, Button(6705), Button(6732), Button(6769), Button(6818), Button(6877), Button(6918),
 				Button(6969), Button(7010), Button(7061), Button(7102), Button(7421), Button(7436));

@@ -541,7 +541,7 @@ namespace Infragistics.Win.UltraWinToolbars
                     DisplayStyle = imageOnly ? ToolStripItemDisplayStyle.Image : ToolStripItemDisplayStyle.ImageAndText };
                 if (holder.Control != null) drop.DropDownItems.Add(NoFinalizer(new ToolStripControlHost(holder.Control) { AutoSize = false, Size = holder.Control.Size }));
                 holder.DropDown = drop;
-                drop.ButtonClick += (s, e) => manager.OnToolClick(root);
+                drop.ButtonClick += (s, e) => drop.ShowDropDown();	// the whole tool opens its control, as a non-segmented drop-down
                 return drop;
             }
             if (root is ComboBoxTool combo)
@@ -600,6 +600,7 @@ namespace Infragistics.Win.UltraWinToolbars
                     continue;
                 }
                 var item = new ToolStripMenuItem(shared.Caption, ImageOf(shared, false)) { Enabled = shared.Enabled, Checked = root.Checked };
+                if (shared.Shortcut != Shortcut.None) item.ShortcutKeys = (Keys)shared.Shortcut;
                 if (root is PopupMenuTool popup) AddMenuItems(item.DropDownItems, popup.Tools);
                 // a pop-up holding no tools clicks as a button
                 if (item.DropDownItems.Count == 0) { var tool = root; item.Click += (s, e) => { if (tool is StateButtonTool) tool.Checked = !tool.Checked; manager.OnToolClick(tool); }; }
