@@ -254,6 +254,7 @@ namespace Brivelin.CyApp
 
     private void OnMouseDown(object sender, System.Windows.Forms.MouseEventArgs mea)
     {
+      if (!this.ContainsFocus) this.Focus();	// Mono does not hand a clicked MDI child the keyboard focus, as Windows does
       if (this.viewMap != null)
         this.viewMap.OnMouseDown(sender, mea);
 
