@@ -12,6 +12,10 @@ Imports Xunit
 ' ValueType box (an Object box would be copied on each pass).
 Public Class DruckTests
 
+    Shared Sub New()
+        Anzeige.Warten()
+    End Sub
+
     Private Shared ReadOnly App As Assembly = GetType(Start.Form_Zentrale).Assembly
     Private Const Alle As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
 

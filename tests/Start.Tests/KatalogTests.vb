@@ -9,6 +9,10 @@ Imports Xunit
 Public Class KatalogTests
     Implements IDisposable
 
+    Shared Sub New()
+        Anzeige.Warten()
+    End Sub
+
     Private Shared ReadOnly App As Assembly = GetType(Start.Form_Zentrale).Assembly
     Private Const Alle As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
 

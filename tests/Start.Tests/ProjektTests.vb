@@ -7,6 +7,10 @@ Imports Xunit
 ' code. Modules, variables and structures are Friend: they are reached by name.
 Public Class ProjektTests
 
+    Shared Sub New()
+        Anzeige.Warten()
+    End Sub
+
     Private Shared ReadOnly App As Assembly = GetType(Start.Form_Zentrale).Assembly
     Private Const Alle As BindingFlags = BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
     Private Ordner As String

@@ -7,6 +7,10 @@ Imports Xunit
 <Collection("Start")>
 Public Class StartTests
 
+    Shared Sub New()
+        Anzeige.Warten()
+    End Sub
+
     Private Shared ReadOnly App As Assembly = GetType(Start.Form_Zentrale).Assembly
 
     Private Shared Function Modul(Name As String) As Type
