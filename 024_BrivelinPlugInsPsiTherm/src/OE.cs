@@ -1,4 +1,4 @@
-using System;using System.Collections.Generic;using System.Drawing;using System.IO;using System.Windows.Forms;using Brivelin.CyAEC;using Brivelin.CyCore;using Brivelin.CyCore.Collections;using Brivelin.CyCore.Graphics2D;using Brivelin.CyCore.Text;using Brivelin.CyCore.V2D;using Brivelin.CyGUI;using Brivelin.CyGUI.Drawing;using Brivelin.CyMath;using Brivelin.CyMath.Geo2D;using Brivelin.CyMath.Geo3D;using Brivelin.PrilaZo;using Brivelin.PrilaZo.IO;using Brivelin.PrilaZo.Win32;using Brivelin.PlugIns.PsiTherm.Elements;using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;using Brivelin.PlugIns.PsiTherm.Forms;using Brivelin.PlugIns.PsiTherm.Printout;using combit.ListLabel23;
+using System;using System.Collections.Generic;using System.Drawing;using System.IO;using System.Windows.Forms;using Brivelin.CyAEC;using Brivelin.CyCore;using Brivelin.CyCore.Collections;using Brivelin.CyCore.Graphics2D;using Brivelin.CyCore.Text;using Brivelin.CyCore.V2D;using Brivelin.CyGUI;using Brivelin.CyGUI.Drawing;using Brivelin.CyMath;using Brivelin.CyMath.Geo2D;using Brivelin.CyMath.Geo3D;using Brivelin.PrilaZo;using Brivelin.PrilaZo.IO;using Brivelin.PrilaZo.Win32;using Brivelin.PlugIns.PsiTherm.Elements;using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;using Brivelin.PlugIns.PsiTherm.Forms;using Brivelin.PlugIns.PsiTherm.Printout;using combit.ListLabel23;using A;using Brivelin.PlugIns.PsiTherm.Utils;
 namespace Brivelin.PlugIns.PsiTherm.Forms.FuExport{internal class PsiExportController{ 
 public PsiThermMainCrtl ge;
 public ListLabel gf;
@@ -70,8 +70,8 @@ if (PsiTherm.ai.IndexOf(TF.L(31423)) >= 0)
 logoInfo.L = true;
 try
 {
-logoInfo.L = new System.Drawing.Bitmap(typeof(PsiTherm), TF.L(31438));
-logoInfo.M = (logoInfo.L != null);
+logoInfo.P = new System.Drawing.Bitmap(typeof(PsiTherm), TF.L(31438));
+logoInfo.M = (logoInfo.P != null);
 }
 catch (System.Exception ex)
 {
@@ -112,7 +112,7 @@ gf.Variables.Add(TF.L(30781), plannerAddress.OfficeLine);
 gf.Variables.Add(TF.L(30826), PsiTherm.L.region);
 gf.Variables.Add(TF.L(30863), logoInfo.L);
 gf.Variables.Add(TF.L(30934), logoInfo.M);
-gf.Variables.Add(TF.L(30989), logoInfo.L);
+gf.Variables.Add(TF.L(30989), logoInfo.P);
 gf.Variables.Add(TF.L(31050), detailElement.PsiProps.PrintStartNumber);
 gf.Variables.Add(TF.L(31099), detailElement.PsiProps.PrintPageUnitText);
 gf.Variables.Add(licenceCompanyKey, licenceCompany);
@@ -350,7 +350,7 @@ props.PrintTemplateFilenamefRSI = chooseTemplateDialog.PsiDetailProps.PrintTempl
 private List<PsiThermItem> CreatePrintItems()
 {
 PsiDetailElement detail = PsiDetailElement.Find(ge.TheViewRef.ViewMap.ViewFoil.BaseObjectList);
-List<PsiThermItem> items = L(new List<GE>() { new GE(detail, ge.TheViewRef) }, detail.PsiProps
+List<PsiThermItem> items = L(new List<DetailElementView>() { new DetailElementView(detail, ge.TheViewRef) }, detail.PsiProps
             );
 return items;
 
@@ -360,7 +360,7 @@ if (view==null)
 {
 return new List<PsiThermItem>();
 }
-List<PsiThermItem> items = PsiExportController.L(new List<GE>() { new GE(detail, view.View) }, detail.PsiProps
+List<PsiThermItem> items = PsiExportController.L(new List<DetailElementView>() { new DetailElementView(detail, view.View) }, detail.PsiProps
             );
 return items;
 }
@@ -373,16 +373,16 @@ return new List<PsiThermItem>();
 /// Pictures are rendered from each entry's own settings, while printProps is shared by all items. A
 /// single exception discards every item, not just the failing one.
 /// </summary>
-public static List<PsiThermItem>L(List<GE>entries,PsiDetailProperties printProps){List<PsiThermItem>items=new List<PsiThermItem>();try{
-foreach (GE entry in entries)
+public static List<PsiThermItem>L(List<DetailElementView>entries,PsiDetailProperties printProps){List<PsiThermItem>items=new List<PsiThermItem>();try{
+foreach (DetailElementView entry in entries)
 {
-PsiDetailProperties entryProps = entry.L.PsiProps;
-PsiThermItem item = new PsiThermItem(entry.L, printProps, entry.ga);
-item.PictureBoundary = PsiExportController.L(entryProps.PictureBoundary, entry.ga);
-item.PictureGradient = PsiExportController.L(entryProps.PictureGradient, entry.ga);
-item.PictureHatched = PsiExportController.L(entryProps.PictureHatched, entry.ga);
-item.PictureIsotherm = PsiExportController.L(entryProps.PictureIsotherm, entry.ga);
-item.PictureHeatFlow = PsiExportController.L(entryProps.PictureHeatFlow, entry.ga);
+PsiDetailProperties entryProps = entry.Element.PsiProps;
+PsiThermItem item = new PsiThermItem(entry.Element, printProps, entry.View);
+item.PictureBoundary = PsiExportController.L(entryProps.PictureBoundary, entry.View);
+item.PictureGradient = PsiExportController.L(entryProps.PictureGradient, entry.View);
+item.PictureHatched = PsiExportController.L(entryProps.PictureHatched, entry.View);
+item.PictureIsotherm = PsiExportController.L(entryProps.PictureIsotherm, entry.View);
+item.PictureHeatFlow = PsiExportController.L(entryProps.PictureHeatFlow, entry.View);
 items.Add(item);
 }
 return items;
@@ -417,11 +417,11 @@ if ((objects.Count > 0))
 // The renderer covers a fixed square of plus or minus 0.8 around the origin and produces a 300 x
 // 300 image.
 double extent = 0.8;
-DE renderer = new DE(new BBox3(new Vector3((-extent), (-extent), 0), new Vector3(extent, extent, 0)), null);
+RenderSqueezer renderer = new RenderSqueezer(new BBox3(new Vector3((-extent), (-extent), 0), new Vector3(extent, extent, 0)), null);
 ViewMan2D viewMan = (ge.TheViewRef.ViewMap.ViewMan as ViewMan2D);
-renderer.L.Scale = viewMan.Scale;
-renderer.L(objects, false);
-bitmap = (renderer.M(300, 300)as System.Drawing.Bitmap);
+renderer.ViewMan.Scale = viewMan.Scale;
+renderer.AddV2DObjects(objects, false);
+bitmap = (renderer.RenderThumbnail(300, 300)as System.Drawing.Bitmap);
 }
 // When nothing could be rendered, the embedded fallback picture is returned, so callers never get
 // null from this method.
@@ -454,12 +454,12 @@ BBox3 bounds = PsiExportController.L(viewMan, detail, savedProps, printBox
             );
 
 int pixelWidth, pixelHeight;
-DE renderer;
+RenderSqueezer renderer;
 PsiExportController.L(viewMap, viewMan, detail, printBox, bounds, out pixelWidth, out pixelHeight,
             out renderer
 );
 
-Brivelin.CyCore.Visibility visibility = renderer.L.ViewVisibilities;
+Brivelin.CyCore.Visibility visibility = renderer.ViewMan.ViewVisibilities;
 switch (bitmapType) { 
 case CE.L: 
 // Each picture type starts from no visible types and adds only what it shows, except CE.M and the
@@ -595,7 +595,7 @@ break;
 // of the picture.
 foreach (BaseObject baseObject in viewMap.ViewFoil.BaseObjectList)
 {
-renderer.L.ViewMan.InsertRepresentation(baseObject);
+renderer.ViewMap.ViewMan.InsertRepresentation(baseObject);
 }
 // The watermark is added only when PsiTherm.ag is below 1.
 if ((PsiTherm.ag < 1L))
@@ -624,10 +624,10 @@ textProperties.TextData.VAlign = VAlignment.Center;
 BText watermark = new BText(document, view, true, center, textProperties);
 // The drawing priority keeps the watermark above the detail's own objects.
 watermark.DrawingPriority = 20;
-renderer.L.InsertText(watermark, center, textProperties, textHeight, textWidth, ((Brivelin.CyCore.V2D.V2DObjectBehaviorFlags)3));
+renderer.ViewMan.InsertText(watermark, center, textProperties, textHeight, textWidth, ((Brivelin.CyCore.V2D.V2DObjectBehaviorFlags)3));
 }
 // A null render result is replaced by the embedded fallback picture.
-bitmap = (renderer.aop() as System.Drawing.Bitmap);
+bitmap = (renderer.RenderImage() as System.Drawing.Bitmap);
 if ((bitmap == null))
 {
 bitmap = new System.Drawing.Bitmap(typeof(PsiTherm), TF.L(29628));
@@ -647,7 +647,7 @@ return new System.Drawing.Bitmap(typeof(PsiTherm), TF.L(29628));
 /// Like the picture-type overload, but visibility and display mode come from the given picture
 /// settings.
 /// </summary>
-public static System.Drawing.Bitmap L(PictureSettingProperties pictureSettings,IView view){CE bitmapType=pictureSettings.BitmapType;System.Drawing.Bitmap bitmap=null;try{
+public static System.Drawing.Bitmap L(PictureSettingProperties pictureSettings,IView view){CE bitmapType=(CE)pictureSettings.BitmapType;System.Drawing.Bitmap bitmap=null;try{
 ViewMap2D viewMap = (view.ViewMap as ViewMap2D);
 ViewMan2D viewMan = (view.ViewMap.ViewMan as ViewMan2D);
 PsiDetailElement detail = PsiDetailElement.Find(viewMap.ViewFoil.BaseObjectList);
@@ -661,12 +661,12 @@ BBox3 bounds = PsiExportController.L(viewMan, detail, savedProps, printBox
             );
 
 int pixelWidth, pixelHeight;
-DE renderer;
+RenderSqueezer renderer;
 PsiExportController.L(viewMap, viewMan, detail, printBox, bounds, out pixelWidth, out pixelHeight,
             out renderer
 );
 
-Brivelin.CyCore.Visibility visibility = renderer.L.ViewVisibilities;
+Brivelin.CyCore.Visibility visibility = renderer.ViewMan.ViewVisibilities;
 // Starts with everything hidden. The current view's exclusions are copied only when the settings
 // ask for it.
 visibility.SetNoTypesVisible();
@@ -702,14 +702,14 @@ detail.PsiProps.DrawHeatSourceElements = false;
 detail.PsiProps.SetDrawingElementsModus(pictureSettings.DisplayMode);
 foreach (BaseObject baseObject in viewMap.ViewFoil.BaseObjectList)
 {
-renderer.L.ViewMan.InsertRepresentation(baseObject);
+renderer.ViewMap.ViewMan.InsertRepresentation(baseObject);
 }
 foreach (BaseObject candidate in viewMap.ViewFoil.BaseObjectList)
 {
 ISuperElement superElement = (candidate as ISuperElement);
 if ((superElement!=null))
 {
-SuperElementPoly.YL(superElement, renderer.L);
+SuperElementPoly.YL(superElement, renderer.ViewMan);
 // This change is made on each super element's own properties, so the PsiProps restore further down
 // does not cover it.
 superElement.SuperProps.MaterialIndex = -1;
@@ -737,9 +737,9 @@ textProperties.TextData.HAlign = HAlignment.Center;
 textProperties.TextData.VAlign = VAlignment.Center;
 BText watermark = new BText(document, view, true, center, textProperties);
 watermark.DrawingPriority = 20;
-renderer.L.InsertText(watermark, center, textProperties, textHeight, textWidth, ((Brivelin.CyCore.V2D.V2DObjectBehaviorFlags)3));
+renderer.ViewMan.InsertText(watermark, center, textProperties, textHeight, textWidth, ((Brivelin.CyCore.V2D.V2DObjectBehaviorFlags)3));
 }
-bitmap = (renderer.aop() as System.Drawing.Bitmap);
+bitmap = (renderer.RenderImage() as System.Drawing.Bitmap);
 if ((bitmap == null))
 {
 bitmap = new System.Drawing.Bitmap(typeof(PsiTherm), TF.L(29628));
@@ -759,7 +759,7 @@ return new System.Drawing.Bitmap(typeof(PsiTherm), TF.L(29628));
 /// with bounds 2 wide and 4 deep gives widthRatio 0.5, so the image is 400 x 600. Without a print
 /// box, the configured size is used unchanged.
 /// </summary>
-internal static void L(ViewMap2D viewMap,ViewMan2D viewMan,PsiDetailElement detail,PsiPrintBoxElement printBox,BBox3 bounds,out int pixelWidth,out int pixelHeight,out DE renderer){pixelWidth=Math.Max(100,detail.PsiProps.PrintPixelWidth1);pixelHeight=Math.Max(100,detail.PsiProps.PrintPixelHeight1);if (printBox!=null){if (bounds.Width< bounds.Depth){
+internal static void L(ViewMap2D viewMap,ViewMan2D viewMan,PsiDetailElement detail,PsiPrintBoxElement printBox,BBox3 bounds,out int pixelWidth,out int pixelHeight,out RenderSqueezer renderer){pixelWidth=Math.Max(100,detail.PsiProps.PrintPixelWidth1);pixelHeight=Math.Max(100,detail.PsiProps.PrintPixelHeight1);if (printBox!=null){if (bounds.Width< bounds.Depth){
 double widthRatio = (bounds.Width / bounds.Depth);
 
 pixelWidth = (int)(pixelWidth * widthRatio);}if (bounds.Width> bounds.Depth){
@@ -768,7 +768,7 @@ double heightRatio = (bounds.Depth / bounds.Width);
 // The top border value is applied to all four sides. When the border depends on scale, it is
 // multiplied by the view scale (for example 0.05 at scale 20 becomes 1.0). A print box replaces
 // the contour bounds and sets the border to zero.
-pixelHeight = (int)(pixelHeight * heightRatio);}}renderer = new DE(bounds, new System.Drawing.Rectangle(0,0,pixelWidth,pixelHeight), viewMap.ViewFoil);renderer.L.Scale = viewMan.Scale;}internal static BBox3 L(ViewMan2D viewMan,PsiDetailElement detail,PsiDetailProperties props,PsiPrintBoxElement printBox){BBox3 bounds=null;
+pixelHeight = (int)(pixelHeight * heightRatio);}}renderer = new RenderSqueezer(bounds, new System.Drawing.Rectangle(0,0,pixelWidth,pixelHeight), viewMap.ViewFoil);renderer.ViewMan.Scale = viewMan.Scale;}internal static BBox3 L(ViewMan2D viewMan,PsiDetailElement detail,PsiDetailProperties props,PsiPrintBoxElement printBox){BBox3 bounds=null;
 // This assumes the detail has at least one bound contour.
 BBox2 contourBox = detail.BoundContur[0].GetBBox();
 double border = props.PrintBorderTop;

@@ -22,7 +22,7 @@ namespace A
 
     private bool isUpdating;
     private BaseObject selectedObject;
-    private YV documentView;
+    private PsiDetailView documentView;
     private IContainer components;
     private L2DView elementView;
     private Infragistics.Win.Misc.UltraGroupBox viewGroupBox;
@@ -80,10 +80,10 @@ namespace A
     /// </summary>
     private void DV_Layout(object sender, LayoutEventArgs e)
     {
-      YV a = YV.L(this);
+      PsiDetailView a = PsiDetailView.FromControl(this);
       if (a == null)
         return;
-      foreach (UValueSectionElement uValueSectionElement in a.M)
+      foreach (UValueSectionElement uValueSectionElement in a.UValueSectionElementList)
         uValueSectionElement.TempColor = Color.Empty;
     }
 
@@ -91,13 +91,13 @@ namespace A
     {
     }
 
-    private void FillBoundaryGrid(YV view)
+    private void FillBoundaryGrid(PsiDetailView view)
     {
-      documentView = YV.L(this);
+      documentView = PsiDetailView.FromControl(this);
       if (documentView == null)
         return;
       boundaryGrid.Rows.Clear();
-      foreach (BoundaryElement boundaryElement in documentView.P)
+      foreach (BoundaryElement boundaryElement in documentView.BoundaryElementList)
       {
         int num1 = boundaryGrid.Rows.Add();
         DataGridViewRow index = boundaryGrid.Rows[num1];
@@ -138,7 +138,7 @@ namespace A
         // that a failed fill does not block every later update.
         if (isUpdating)
           return;
-        YV a = YV.L(this);
+        PsiDetailView a = PsiDetailView.FromControl(this);
         if (a == null)
           return;
         isUpdating = true;
@@ -191,7 +191,7 @@ namespace A
     /// </summary>
     private void HighlightOnly(BaseObject selected)
     {
-      foreach (object obj in documentView.P)
+      foreach (object obj in documentView.BoundaryElementList)
       {
         BaseObject other = (BaseObject) obj;
         if (!other.Equals(selected))
@@ -202,7 +202,7 @@ namespace A
 
     private void ShowAllBoundaries()
     {
-      foreach (object obj in documentView.P)
+      foreach (object obj in documentView.BoundaryElementList)
       {
         BaseObject boundary = (BaseObject) obj;
         elementView.Selected(boundary);
@@ -248,15 +248,15 @@ namespace A
     {
       // Every boundary is set to -1 first, so the rows show no room when the grid is refilled
       // below.
-      foreach (BoundaryElement boundaryElement in documentView.P)
+      foreach (BoundaryElement boundaryElement in documentView.BoundaryElementList)
         boundaryElement.BoundProps.RoomNumber = -1;
-      YV a = YV.L(this);
+      PsiDetailView a = PsiDetailView.FromControl(this);
       if (a == null)
         return;
-      ((List<L2DRoomData>) a.L.PsiProps.RoomMatrix.RoomList).Clear();
-      a.L.PsiProps.RoomMatrix.ClearHeatFlows();
-      a.L.PsiProps.RoomMatrix.ClearRoomPairs();
-      a.L.PsiProps.RoomMatrix.InitPsiValueList();
+      ((List<L2DRoomData>) a.PsiDetailElement.PsiProps.RoomMatrix.RoomList).Clear();
+      a.PsiDetailElement.PsiProps.RoomMatrix.ClearHeatFlows();
+      a.PsiDetailElement.PsiProps.RoomMatrix.ClearRoomPairs();
+      a.PsiDetailElement.PsiProps.RoomMatrix.InitPsiValueList();
       FillBoundaryGrid(a);
       ShowAllBoundaries();
       elementView.Refresh();

@@ -1,0 +1,15 @@
+using System.Drawing;
+
+namespace A
+{
+  /// <summary>
+  /// The planner logo of the printout: whether the product version carries one (L), whether its
+  /// picture could be loaded (M) and the picture (P).
+  /// </summary>
+  internal class YE
+  {
+    public bool L;
+    public bool M;
+    public Bitmap P;
+  }
+}
