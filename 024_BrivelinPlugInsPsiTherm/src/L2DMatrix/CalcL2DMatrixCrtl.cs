@@ -35,18 +35,19 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
         public CalcL2DMatrixCrtl()
         {
             InitializeComponent();
-            this.m_MeltaBexCtrl.NewView += new MeltaBexControl.NewViewHandler(this.OnNewView);
+            this.m_MeltaBexCtrl.NewView += new L2DView.NewViewHandler(this.OnNewView);
+            this.m_MeltaBexCtrl.PMEventHandler += new L2DView.PMEvent(this.InitMeltaBex);
         }
 
         #region Dialog Private
 
         
-        private void OnNewView(PsiView newView)
+        private void OnNewView(PsiDetailView newView)
         {
             CalcL2DMatrixCrtl.InitDataGridView(newView, this, m_DataGridView, m_RoomColumn);
         }
 
-        private static void InitDataGridView(PsiView newView, Control parent, DataGridView dataGridView, DataGridViewTextBoxColumn roomColumn)
+        private static void InitDataGridView(PsiDetailView newView, Control parent, DataGridView dataGridView, DataGridViewTextBoxColumn roomColumn)
         {
             try
             {
@@ -58,7 +59,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                     culture.NumberDecimalDigits = 4;
                 }
 
-                L2DRoomMatrix roomMatrix = PsiView.Get(parent).Detail.PsiProps.RoomMatrix;
+                L2DRoomMatrix roomMatrix = PsiDetailView.FromControl(parent).PsiDetailElement.PsiProps.RoomMatrix;
 
                 dataGridView.Columns.Clear();
 
@@ -134,13 +135,13 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                     return;
                 }
 
-                PsiView psiView = PsiView.Get(this);
-                L2DRoomMatrix roomMatrix = psiView.Detail.PsiProps.RoomMatrix;
+                PsiDetailView psiView = PsiDetailView.FromControl(this);
+                L2DRoomMatrix roomMatrix = psiView.PsiDetailElement.PsiProps.RoomMatrix;
 
                 // Farbe löschen
-                foreach (BoundaryElement curElement in psiView.ColoredBoundaryElements)
+                foreach (BoundaryElement curElement in psiView.BoundaryElementList)
                 {
-                    m_MeltaBexCtrl.RemoveImage(curElement);
+                    m_MeltaBexCtrl.View2DRemoved(curElement);
                 }
 
                 // The room fill is shown only once the matrix is calculated; otherwise the fill is
@@ -150,13 +151,13 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                     m_RoomColorImage.OwnPlot = roomMatrix.RoomList[rowIndex].FemPlot;
                     m_RoomColorImage.OwnDrawFillTransparentFactor = 0.5;
 
-                    m_MeltaBexCtrl.AppendImage(m_RoomColorImage);
+                    m_MeltaBexCtrl.View2DInserted(m_RoomColorImage);
                 }
                 else
                 {
                     m_RoomColorImage.OwnPlot = null;
 
-                    m_MeltaBexCtrl.RemoveImage(m_RoomColorImage);
+                    m_MeltaBexCtrl.View2DRemoved(m_RoomColorImage);
                 }
 
                 // Column index minus one selects the neighbour in NeigIdList, matching the offset
@@ -174,11 +175,11 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                             roomNumber = roomMatrix.RoomList[rowIndex].RoomID;
                         }
 
-                        foreach (BoundaryElement curElement in psiView.ColoredBoundaryElements)
+                        foreach (BoundaryElement curElement in psiView.BoundaryElementList)
                         {
                             if (curElement.BoundProps.RoomNumber == roomNumber)
                             {
-                                m_MeltaBexCtrl.AppendImage(curElement);
+                                m_MeltaBexCtrl.View2DInserted(curElement);
                             }
                         }
                     }
@@ -212,7 +213,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                     return;
                 }
 
-                PsiView psiView = PsiView.Get(this);
+                PsiDetailView psiView = PsiDetailView.FromControl(this);
                 if (psiView == null)
                 {
                     return;
@@ -256,11 +257,11 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                 curDetailProperties.SetDrawingElementsModus(DrawingElementsModus.OnePictureForAllSuperElements);
             }
 
-            PsiView psiView = PsiView.Get(this);
+            PsiDetailView psiView = PsiDetailView.FromControl(this);
             if (psiView != null)
             {
                 PsiColorProperties roomColorProperties = new PsiColorProperties(typeof(PsiColorElement), 0);
-                m_RoomColorImage = new PsiColorElement(psiView.Detail.Document, roomColorProperties);
+                m_RoomColorImage = new PsiColorElement(psiView.PsiDetailElement.Document, roomColorProperties);
                 m_RoomColorImage.IsViewSpecific = true;
 
                 // Applies the initial highlight as soon as the fill image exists.
@@ -270,7 +271,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 
         private void SetAvailability()
         {
-            PsiView psiView = PsiView.Get(this);
+            PsiDetailView psiView = PsiDetailView.FromControl(this);
             if (psiView == null)
             {
                 return;
@@ -279,7 +280,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             // The label is cleared on every call and set again only while the heat flow is still
             // empty.
             m_CalculateInformationLabel.Text = "";
-            if (psiView.Detail.PsiProps.RoomMatrix.IsEmptyHeatflow)
+            if (psiView.PsiDetailElement.PsiProps.RoomMatrix.IsEmptyHeatflow)
             {
                 m_CalculateInformationLabel.Text = ResourceHelper.GetString("IDS_L2DMatrixCalculate");
             }
@@ -312,10 +313,10 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
         {
             try
             {
-                PsiView psiView = PsiView.Get(this);
+                PsiDetailView psiView = PsiDetailView.FromControl(this);
                 if (psiView != null)
                 {
-                    psiView.Detail.ShowCalculationProtocol();
+                    psiView.PsiDetailElement.ShowCalculationProtocol();
                 }
             }
             catch (Exception exception)
@@ -328,10 +329,10 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
         {
             try
             {
-                PsiView psiView = PsiView.Get(this);
+                PsiDetailView psiView = PsiDetailView.FromControl(this);
                 // Es wird direkt berechnet
-                psiView.Detail.PsiProps.CalcWithFemCalculation = true;
-                psiView.Detail.IniCalc(null);
+                psiView.PsiDetailElement.PsiProps.CalcWithFemCalculation = true;
+                psiView.PsiDetailElement.IniCalc(null);
                 CalcL2DMatrixCrtl.InitDataGridView(psiView, this, m_DataGridView, m_RoomColumn);
                 SetAvailability();
             }
@@ -373,7 +374,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             this.m_HeatFlowColumn = new System.Windows.Forms.DataGridViewTextBoxColumn();
             this.m_GroupBox = new Infragistics.Win.Misc.UltraGroupBox();
             this.m_CalculateInformationLabel = new Infragistics.Win.Misc.UltraLabel();
-            this.m_MeltaBexCtrl = new Brivelin.MeltaBex.MeltaBexControl();
+            this.m_MeltaBexCtrl = new L2DView();
             this.m_SplitContainter.Panel1.SuspendLayout();
             this.m_SplitContainter.Panel2.SuspendLayout();
             this.m_SplitContainter.SuspendLayout();
@@ -535,7 +536,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
         private DataGridViewTextBoxColumn m_RoomColumn;
         private DataGridViewTextBoxColumn m_HeatFlowColumn;
         private Infragistics.Win.Misc.UltraGroupBox m_GroupBox;
-        private MeltaBexControl m_MeltaBexCtrl;
+        private L2DView m_MeltaBexCtrl;
         private Infragistics.Win.Misc.UltraLabel m_CalculateInformationLabel;
 
 

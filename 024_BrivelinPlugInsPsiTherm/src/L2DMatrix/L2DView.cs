@@ -11,6 +11,7 @@ using Brivelin.CyCore.Collections;
 using Brivelin.PrilaZo;
 
 using Brivelin.PlugIns.PsiTherm.Elements;
+using Brivelin.PlugIns.PsiTherm.Utils;
 
 namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 	/// <summary>
@@ -19,8 +20,11 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 	internal class L2DView:UserControl {
 		public delegate void PMEvent (Visibility/*!*/visi, PsiDetailProperties/*!*/psiProps);
 		public event PMEvent PMEventHandler;
+		public delegate void NewViewHandler(PsiDetailView/*!*/newView);
+		/// <summary>Raised when the view is built anew for the dialog's detail.</summary>
+		public event NewViewHandler NewView;
 		
-		private DisplayEngine viewDE;
+		private RenderSqueezer viewDE;
 		private System.ComponentModel.IContainer components;
 
 		public L2DView() {
@@ -45,7 +49,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 						using (Brush bkgBrush=new SolidBrush(Color.White)) {
 							g.FillRectangle(bkgBrush, rect);
 						}
-						viewDE.Paint(g);
+						viewDE.Draw(g);
 						e.Graphics.DrawImageUnscaled(bmp, 0, 0);
 					}
 				}
@@ -74,7 +78,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 				if (viewDE!=null) {
 					// The engine is rebuilt only when the size changed by at least one pixel.
 					// Otherwise false is returned and no refresh follows.
-					if (Math.Abs(viewDE.Bounds.Width-this.Size.Width)<1 && Math.Abs(viewDE.Bounds.Height-this.Size.Height)<1) {
+					if (Math.Abs(viewDE.DrawRectangle.Width-this.Size.Width)<1 && Math.Abs(viewDE.DrawRectangle.Height-this.Size.Height)<1) {
 						return false;		// size unchanged, nothing todo...
 					}
 				}
@@ -91,7 +95,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 
 				int w = this.Size.Width;
 				int h = this.Size.Height;
-				viewDE = new DisplayEngine(box, new Rectangle(0, 0, w, h), viewMap2D.ViewFoil);
+				viewDE = new RenderSqueezer(box, new Rectangle(0, 0, w, h), viewMap2D.ViewFoil);
 				
 				viewDE.ViewMan.Scale = viewMan2D.Scale;
 
@@ -107,6 +111,9 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 					viewDE.ViewMan.InsertRepresentation(bo);
 				}
 				viewDE.ViewMap.ShowAll();
+				if (NewView!=null) {
+					NewView(psiDetailView);
+				}
 				return true;
 			} catch {
 				return false;

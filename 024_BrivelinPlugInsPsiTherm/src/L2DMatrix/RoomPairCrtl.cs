@@ -8,6 +8,8 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
     using Brivelin.PlugIns.PsiTherm.Elements;
     using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
     using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
+    using Brivelin.PlugIns.PsiTherm.Views.Drawing.Legend;
+    using A;
     using Brivelin.PrilaZo;
     using Infragistics.Win.Misc;
     using Infragistics.Win.UltraWinEditors;
@@ -19,7 +21,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
     public class RoomPairCrtl : UserControl
     {
         private bool isUpdatingDialog;
-        private BaseList<PaddingData> paddingList = new BaseList<PaddingData>();
+        private BaseList<Legend_PsiRoomData> paddingList = new BaseList<Legend_PsiRoomData>();
         private int selectedRowIndex = -1;
         private IContainer components;
         private SplitContainer splitContainer;
@@ -30,42 +32,43 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
         private UltraGroupBox roomPairGroupBox;
         private DataGridView roomPairGrid;
         private UltraGroupBox visuGroupBox;
-        private VisuCrsPls visuControl;
+        private L2DView visuControl;
         private UltraButton clearButton;
         private UltraButton setAllPairsButton;
 
         public RoomPairCrtl()
         {
             this.InitializeComponent();
-            this.visuControl.VisuConfigChanged += new VisuCrsPls.VisuConfigDelegate(this.VisuConfigChanged);
+            this.visuControl.NewView += new L2DView.NewViewHandler(this.VisuConfigChanged);
+            this.visuControl.PMEventHandler += new L2DView.PMEvent(this.ApplyVisibility);
         }
 
         protected override void InitLayout()
         {
             this.paddingList.Clear();
-            this.infoTextEditor.Text = ResourceHelper.GetString(EncodedStrings.Get(20628));
-            this.infoTextEditor.Text = this.infoTextEditor.Text + EncodedStrings.Get(33175);
-            this.infoTextEditor.Text = this.infoTextEditor.Text + ResourceHelper.GetString(EncodedStrings.Get(20681));
-            this.infoTextEditor.Text = this.infoTextEditor.Text + EncodedStrings.Get(33175);
-            this.infoTextEditor.Text = this.infoTextEditor.Text + ResourceHelper.GetString(EncodedStrings.Get(20734));
+            this.infoTextEditor.Text = ResourceHelper.GetString(TF.L(20628));
+            this.infoTextEditor.Text = this.infoTextEditor.Text + TF.L(33175);
+            this.infoTextEditor.Text = this.infoTextEditor.Text + ResourceHelper.GetString(TF.L(20681));
+            this.infoTextEditor.Text = this.infoTextEditor.Text + TF.L(33175);
+            this.infoTextEditor.Text = this.infoTextEditor.Text + ResourceHelper.GetString(TF.L(20734));
             base.InitLayout();
-            CyAEC currentAECData = CyAEC.getCurrentAECData(this);
+            PsiDetailView currentAECData = PsiDetailView.FromControl(this);
             if (currentAECData != null)
             {
-                foreach (UValueSectionElement element in currentAECData.UValueSectionElements)
+                foreach (UValueSectionElement element in currentAECData.UValueSectionElementList)
                 {
                     element.TempColor = Color.Empty;
                 }
             }
         }
 
-        private void VisuConfigChanged(CyAEC AECData)
+        private void VisuConfigChanged(PsiDetailView AECData)
         {
             if ((this.paddingList == null) || (this.paddingList.Count <= 1))
             {
-                CyAEC associatedAECData = CyAEC.getCurrentAECData(this);
-                this.paddingList = PaddingData.getPaddingDataList(associatedAECData.Elements);
-                L2DRoomMatrix roomMatrix = associatedAECData.Settings.PsiProps.RoomMatrix;
+                PsiDetailView associatedAECData = PsiDetailView.FromControl(this);
+                this.paddingList = Legend_PsiRoomData.Get_Room_Ordered(associatedAECData.BoundaryElementList);
+                L2DRoomMatrix roomMatrix = associatedAECData.PsiDetailElement.PsiProps.RoomMatrix;
                 bool flag = roomMatrix.RoomList.Count == this.paddingList.Count;
                 if (flag)
                 {
@@ -73,7 +76,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                          (i < roomMatrix.RoomList.Count) & flag;
                          i++)
                     {
-                        if (this.paddingList[i].PaddingID != roomMatrix.RoomList[i].RoomID)
+                        if (this.paddingList[i].RoomIdx != roomMatrix.RoomList[i].RoomID)
                         {
                             flag = false;
                         }
@@ -82,44 +85,44 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                 if (!flag)
                 {
                     roomMatrix.RoomList.Clear();
-                    foreach (PaddingData data in this.paddingList)
+                    foreach (Legend_PsiRoomData data in this.paddingList)
                     {
-                        PaddingData PaddingData = data;
+                        Legend_PsiRoomData PaddingData = data;
                         L2DRoomData item = new L2DRoomData
                         {
-                            RoomID = PaddingData.PaddingID
+                            RoomID = PaddingData.RoomIdx
                         };
                         roomMatrix.RoomList.Add(item);
                     }
                 }
                 this.roomPairGrid.Columns.Clear();
                 this.roomPairGrid.Columns.Add(this.roomColumn);
-                foreach (PaddingData data2 in this.paddingList)
+                foreach (Legend_PsiRoomData data2 in this.paddingList)
                 {
-                    PaddingData PaddingData2 = data2;
+                    Legend_PsiRoomData PaddingData2 = data2;
                     DataGridViewCheckBoxColumn column = new DataGridViewCheckBoxColumn
                     {
                         FillWeight = 25f
                     };
                     DataGridViewCheckBoxColumn column2 = column;
-                    int num = PaddingData2.PaddingID;
+                    int num = PaddingData2.RoomIdx;
                     column2.HeaderText = num.ToString();
                     DataGridViewCheckBoxColumn column3 = column;
-                    string str = EncodedStrings.Get(33759);
-                    num = PaddingData2.PaddingID;
+                    string str = TF.L(33759);
+                    num = PaddingData2.RoomIdx;
                     column3.Name = str + num.ToString();
                     column.Width = 25;
                     this.roomPairGrid.Columns.Add(column);
                 }
                 this.roomPairGrid.Rows.Clear();
-                foreach (PaddingData data3 in this.paddingList)
+                foreach (Legend_PsiRoomData data3 in this.paddingList)
                 {
-                    PaddingData AreaPaddingData3 = data3;
+                    Legend_PsiRoomData AreaPaddingData3 = data3;
                     int num2 = this.roomPairGrid.Rows.Add();
                     DataGridViewRow row = this.roomPairGrid.Rows[num2];
                     row.Tag = AreaPaddingData3;
                     DataGridViewCell cell = row.Cells[0];
-                    int num3 = AreaPaddingData3.PaddingID;
+                    int num3 = AreaPaddingData3.RoomIdx;
                     cell.Value = num3.ToString();
                     for (int j = 0; j < this.paddingList.Count; j++)
                     {
@@ -127,7 +130,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                         {
                             DataGridViewTextBoxCell cell2 = new DataGridViewTextBoxCell
                             {
-                                Value = EncodedStrings.Get(12672)
+                                Value = TF.L(12672)
                             };
                             row.Cells[1 + j] = cell2;
                             row.Cells[1 + j].ReadOnly = true;
@@ -156,7 +159,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                         {
                             DataGridViewTextBoxCell cell3 = new DataGridViewTextBoxCell
                             {
-                                Value = EncodedStrings.Get(12672)
+                                Value = TF.L(12672)
                             };
                             row2.Cells[k] = cell3;
                             row2.Cells[k].ReadOnly = true;
@@ -170,9 +173,9 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
         {
             try
             {
-                foreach (BoundaryElement element in this.GetPaddingDataByIndex(paddingId).BoundaryElements)
+                foreach (BoundaryElement element in this.GetPaddingDataByIndex(paddingId).TempElementCollAtRoomsList)
                 {
-                    this.visuControl.ShowBaseObject(element);
+                    this.visuControl.View2DInserted(element);
                 }
             }
             catch (Exception exception)
@@ -185,9 +188,9 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
         {
             try
             {
-                foreach (BoundaryElement element in this.GetPaddingDataByIndex(paddingId).BoundaryElements)
+                foreach (BoundaryElement element in this.GetPaddingDataByIndex(paddingId).TempElementCollAtRoomsList)
                 {
-                    this.visuControl.HideBaseObject(element);
+                    this.visuControl.View2DRemoved(element);
                 }
             }
             catch (Exception exception)
@@ -200,9 +203,9 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
         {
             try
             {
-                foreach (BoundaryElement element in this.GetPaddingDataByIndex(paddingId).BoundaryElements)
+                foreach (BoundaryElement element in this.GetPaddingDataByIndex(paddingId).TempElementCollAtRoomsList)
                 {
-                    this.visuControl.BringToFront(element);
+                    this.visuControl.View2DInserted(element);
                 }
             }
             catch (Exception exception)
@@ -215,9 +218,9 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
         {
             try
             {
-                foreach (BoundaryElement element in this.GetPaddingDataByIndex(paddingId).BoundaryElements)
+                foreach (BoundaryElement element in this.GetPaddingDataByIndex(paddingId).TempElementCollAtRoomsList)
                 {
-                    this.visuControl.ClearTempLook(element);
+                    this.visuControl.Modified(element);
                 }
             }
             catch (Exception exception)
@@ -230,7 +233,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
         {
             try
             {
-                foreach (BoundaryElement element in this.GetPaddingDataByIndex(paddingId).BoundaryElements)
+                foreach (BoundaryElement element in this.GetPaddingDataByIndex(paddingId).TempElementCollAtRoomsList)
                 {
                     element.TempColor = color;
                 }
@@ -247,38 +250,38 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             {
                 if (rowIndex < 0)
                 {
-                    foreach (PaddingData data in this.paddingList)
+                    foreach (Legend_PsiRoomData data in this.paddingList)
                     {
-                        this.ShowPadding(data.PaddingID);
-                        this.ClearPaddingTempLook(data.PaddingID);
-                        this.HidePadding(data.PaddingID);
-                        this.SetPaddingTempColor(data.PaddingID, Color.Empty);
+                        this.ShowPadding(data.RoomIdx);
+                        this.ClearPaddingTempLook(data.RoomIdx);
+                        this.HidePadding(data.RoomIdx);
+                        this.SetPaddingTempColor(data.RoomIdx, Color.Empty);
                     }
-                    CyAEC currentAECData = CyAEC.getCurrentAECData(this);
+                    PsiDetailView currentAECData = PsiDetailView.FromControl(this);
                     if (currentAECData != null)
                     {
-                        foreach (UValueSectionElement element in currentAECData.UValueSectionElements)
+                        foreach (UValueSectionElement element in currentAECData.UValueSectionElementList)
                         {
-                            this.visuControl.ClearTempLook(element);
+                            this.visuControl.Modified(element);
                         }
                     }
                 }
                 else
                 {
                     this.selectedRowIndex = rowIndex;
-                    PaddingData tag = null;
+                    Legend_PsiRoomData tag = null;
                     if ((rowIndex >= 0) && (rowIndex <= this.roomPairGrid.Rows.Count))
                     {
-                        tag = this.roomPairGrid.Rows[rowIndex].Tag as PaddingData;
+                        tag = this.roomPairGrid.Rows[rowIndex].Tag as Legend_PsiRoomData;
                         if (tag != null)
                         {
-                            this.SetPaddingTempColor(tag.PaddingID, Color.Red);
-                            this.ShowPadding(tag.PaddingID);
+                            this.SetPaddingTempColor(tag.RoomIdx, Color.Red);
+                            this.ShowPadding(tag.RoomIdx);
                         }
                     }
                     if ((rowIndex >= 0) && (rowIndex <= this.roomPairGrid.Rows.Count))
                     {
-                        BaseList<PaddingData> list = new BaseList<PaddingData>();
+                        BaseList<Legend_PsiRoomData> list = new BaseList<Legend_PsiRoomData>();
                         DataGridViewRow row = this.roomPairGrid.Rows[rowIndex];
                         for (int i = 1;
                              i < row.Cells.Count;
@@ -287,17 +290,17 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                             DataGridViewCheckBoxCell cell = row.Cells[i] as DataGridViewCheckBoxCell;
                             if (this.isCheckBoxCellChecked(cell))
                             {
-                                PaddingData PaddingData = cell.Tag as PaddingData;
+                                Legend_PsiRoomData PaddingData = cell.Tag as Legend_PsiRoomData;
                                 if (((PaddingData != null) && !list.Contains(PaddingData)) && !PaddingData.Equals(tag))
                                 {
                                     list.Add(PaddingData);
                                 }
                             }
                         }
-                        foreach (PaddingData data3 in list)
+                        foreach (Legend_PsiRoomData data3 in list)
                         {
-                            this.SetPaddingTempColor(data3.PaddingID, Color.Gray);
-                            this.ShowPadding(data3.PaddingID);
+                            this.SetPaddingTempColor(data3.RoomIdx, Color.Gray);
+                            this.ShowPadding(data3.RoomIdx);
                         }
                     }
                 }
@@ -370,10 +373,10 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                      i++)
                 {
                     L2DRoomData item = new L2DRoomData();
-                    PaddingData tag = this.roomPairGrid.Rows[i].Tag as PaddingData;
+                    Legend_PsiRoomData tag = this.roomPairGrid.Rows[i].Tag as Legend_PsiRoomData;
                     if (tag != null)
                     {
-                        item.RoomID = tag.PaddingID;
+                        item.RoomID = tag.RoomIdx;
                     }
                     for (int j = 0;
                          j < count;
@@ -385,10 +388,10 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                             DataGridViewCheckBoxCell cell = this.roomPairGrid.Rows[i].Cells[j + 1] as DataGridViewCheckBoxCell;
                             if (this.isCheckBoxCellChecked(cell))
                             {
-                                PaddingData data2 = cell.Tag as PaddingData;
+                                Legend_PsiRoomData data2 = cell.Tag as Legend_PsiRoomData;
                                 if (data2 != null)
                                 {
-                                    neigID = data2.PaddingID;
+                                    neigID = data2.RoomIdx;
                                 }
                             }
                         }
@@ -414,7 +417,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                 {
                     return;
                 }
-                CyAEC currentAECData = CyAEC.getCurrentAECData(this);
+                PsiDetailView currentAECData = PsiDetailView.FromControl(this);
                 if (currentAECData != null)
                 {
                     this.isUpdatingDialog = true;
@@ -454,11 +457,11 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             this.roomPairGrid.Refresh();
         }
 
-        private PaddingData GetPaddingDataByIndex(int PaddingIndex)
+        private Legend_PsiRoomData GetPaddingDataByIndex(int PaddingIndex)
         {
-            foreach (PaddingData data in this.paddingList)
+            foreach (Legend_PsiRoomData data in this.paddingList)
             {
-                if (data.PaddingID == PaddingIndex)
+                if (data.RoomIdx == PaddingIndex)
                 {
                     return data;
                 }
@@ -472,7 +475,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             {
                 if (e.ColumnIndex == 0)
                 {
-                    if ((e.RowIndex < this.roomPairGrid.Rows.Count) && ((this.roomPairGrid.Rows[e.RowIndex].Tag is PaddingData) && (e.RowIndex != this.selectedRowIndex)))
+                    if ((e.RowIndex < this.roomPairGrid.Rows.Count) && ((this.roomPairGrid.Rows[e.RowIndex].Tag is Legend_PsiRoomData) && (e.RowIndex != this.selectedRowIndex)))
                     {
                         this.HighlightRoom(-1);
                         this.HighlightRoom(e.RowIndex);
@@ -537,13 +540,13 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 
         private void RoomPairCrtl_Layout(object sender, LayoutEventArgs e)
         {
-            CyAEC currentAECData = CyAEC.getCurrentAECData(this);
+            PsiDetailView currentAECData = PsiDetailView.FromControl(this);
             if (currentAECData != null)
             {
-                if (currentAECData.Settings.PsiProps.RoomMatrix.IsEmptyRoomPairs)
+                if (currentAECData.PsiDetailElement.PsiProps.RoomMatrix.IsEmptyRoomPairs)
                 {
                     this.paddingList.Clear();
-                    foreach (UValueSectionElement element in currentAECData.UValueSectionElements)
+                    foreach (UValueSectionElement element in currentAECData.UValueSectionElementList)
                     {
                         element.TempColor = Color.Empty;
                     }
@@ -557,11 +560,11 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 
         private void ClearButton_Click(object sender, EventArgs e)
         {
-            CyAEC currentAECData = CyAEC.getCurrentAECData(this);
+            PsiDetailView currentAECData = PsiDetailView.FromControl(this);
             if (currentAECData != null)
             {
                 this.paddingList.Clear();
-                currentAECData.Settings.PsiProps.RoomMatrix.ClearRoomPairs();
+                currentAECData.PsiDetailElement.PsiProps.RoomMatrix.ClearRoomPairs();
                 this.VisuConfigChanged(currentAECData);
             }
         }
@@ -570,17 +573,17 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
         {
             try
             {
-                CyAEC currentAECData = CyAEC.getCurrentAECData(this);
+                PsiDetailView currentAECData = PsiDetailView.FromControl(this);
                 if (currentAECData != null)
                 {
-                    L2DRoomMatrix roomMatrix = currentAECData.Settings.PsiProps.RoomMatrix;
+                    L2DRoomMatrix roomMatrix = currentAECData.PsiDetailElement.PsiProps.RoomMatrix;
                     for (int i = 0;
                          i < this.paddingList.Count;
                          i++)
                     {
                         roomMatrix.RoomList[i].NeigIdList.Clear();
                         roomMatrix.RoomList[i].HeatFlowList.Clear();
-                        roomMatrix.RoomList[i].RoomID = this.paddingList[i].PaddingID;
+                        roomMatrix.RoomList[i].RoomID = this.paddingList[i].RoomIdx;
                         for (int j = 0;
                              j < this.paddingList.Count;
                              j++)
@@ -626,7 +629,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             this.roomColumn = new DataGridViewTextBoxColumn();
             this.roomPairColumn = new DataGridViewCheckBoxColumn();
             this.visuGroupBox = new UltraGroupBox();
-            this.visuControl = new VisuCrsPls();
+            this.visuControl = new L2DView();
             this.setAllPairsButton = new UltraButton();
             this.splitContainer.Panel1.SuspendLayout();
             this.splitContainer.Panel2.SuspendLayout();
@@ -643,7 +646,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             this.splitContainer.Dock = DockStyle.Fill;
             this.splitContainer.FixedPanel = FixedPanel.Panel1;
             this.splitContainer.Location = new Point(0, 0);
-            this.splitContainer.Name = EncodedStrings.Get(33650);
+            this.splitContainer.Name = TF.L(33650);
             this.splitContainer.Panel1.Controls.Add(this.infoGroupBox);
             this.splitContainer.Panel1.Controls.Add(this.roomPairGroupBox);
             this.splitContainer.Panel2.Controls.Add(this.visuGroupBox);
@@ -654,14 +657,14 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             this.infoGroupBox.Anchor = AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Right;
             this.infoGroupBox.Controls.Add(this.infoTextEditor);
             this.infoGroupBox.Location = new Point(3, 3);
-            this.infoGroupBox.Name = EncodedStrings.Get(33681);
+            this.infoGroupBox.Name = TF.L(33681);
             this.infoGroupBox.Size = new Size(0x15c, 0x9d);
             this.infoGroupBox.TabIndex = 3;
-            this.infoGroupBox.Text = EncodedStrings.Get(33696);
+            this.infoGroupBox.Text = TF.L(33696);
             this.infoTextEditor.Dock = DockStyle.Fill;
             this.infoTextEditor.Location = new Point(3, 0x10);
             this.infoTextEditor.Multiline = true;
-            this.infoTextEditor.Name = EncodedStrings.Get(33711);
+            this.infoTextEditor.Name = TF.L(33711);
             this.infoTextEditor.ReadOnly = true;
             this.infoTextEditor.Size = new Size(0x156, 0x8a);
             this.infoTextEditor.TabIndex = 0;
@@ -670,22 +673,22 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             this.roomPairGroupBox.Controls.Add(this.clearButton);
             this.roomPairGroupBox.Controls.Add(this.roomPairGrid);
             this.roomPairGroupBox.Location = new Point(0, 0xa6);
-            this.roomPairGroupBox.Name = EncodedStrings.Get(33413);
+            this.roomPairGroupBox.Name = TF.L(33413);
             this.roomPairGroupBox.Size = new Size(350, 310);
             this.roomPairGroupBox.TabIndex = 2;
-            this.roomPairGroupBox.Text = EncodedStrings.Get(36828);
+            this.roomPairGroupBox.Text = TF.L(36828);
             this.clearButton.Anchor = AnchorStyles.Bottom | AnchorStyles.Left;
             this.clearButton.Location = new Point(3, 0x116);
-            this.clearButton.Name = EncodedStrings.Get(33473);
+            this.clearButton.Name = TF.L(33473);
             this.clearButton.Size = new Size(0x87, 0x19);
             this.clearButton.TabIndex = 6;
-            this.clearButton.Text = EncodedStrings.Get(33498);
+            this.clearButton.Text = TF.L(33498);
             this.clearButton.Click += new EventHandler(this.ClearButton_Click);
             this.roomPairGrid.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
             this.roomPairGrid.ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.AutoSize;
             this.roomPairGrid.Columns.AddRange(new DataGridViewColumn[] { this.roomColumn, this.roomPairColumn });
             this.roomPairGrid.Location = new Point(3, 0x10);
-            this.roomPairGrid.Name = EncodedStrings.Get(33513);
+            this.roomPairGrid.Name = TF.L(33513);
             this.roomPairGrid.RowHeadersBorderStyle = DataGridViewHeaderBorderStyle.None;
             this.roomPairGrid.RowHeadersVisible = false;
             this.roomPairGrid.Size = new Size(0x158, 0x100);
@@ -696,38 +699,38 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             this.roomPairGrid.CellEnter += new DataGridViewCellEventHandler(this.RoomPairGrid_CellEnter);
             this.roomPairGrid.CellContentClick += new DataGridViewCellEventHandler(this.RoomPairGrid_CellContentClick);
             this.roomColumn.FillWeight = 50f;
-            this.roomColumn.HeaderText = EncodedStrings.Get(33626);
-            this.roomColumn.Name = EncodedStrings.Get(33567);
+            this.roomColumn.HeaderText = TF.L(33626);
+            this.roomColumn.Name = TF.L(33567);
             this.roomColumn.ReadOnly = true;
             this.roomColumn.Width = 50;
             this.roomPairColumn.FillWeight = 25f;
-            this.roomPairColumn.HeaderText = EncodedStrings.Get(33976);
-            this.roomPairColumn.Name = EncodedStrings.Get(33979);
+            this.roomPairColumn.HeaderText = TF.L(33976);
+            this.roomPairColumn.Name = TF.L(33979);
             this.roomPairColumn.Width = 0x19;
             this.visuGroupBox.Controls.Add(this.visuControl);
             this.visuGroupBox.Dock = DockStyle.Fill;
             this.visuGroupBox.Location = new Point(0, 0);
-            this.visuGroupBox.Name = EncodedStrings.Get(33338);
+            this.visuGroupBox.Name = TF.L(33338);
             this.visuGroupBox.Size = new Size(0x18a, 0x1dc);
             this.visuGroupBox.TabIndex = 1;
-            this.visuGroupBox.Text = EncodedStrings.Get(33359);
+            this.visuGroupBox.Text = TF.L(33359);
             this.visuControl.BackColor = Color.White;
             this.visuControl.Dock = DockStyle.Fill;
             this.visuControl.Location = new Point(3, 0x10);
-            this.visuControl.Name = EncodedStrings.Get(33376);
+            this.visuControl.Name = TF.L(33376);
             this.visuControl.Size = new Size(0x184, 0x1c9);
             this.visuControl.TabIndex = 0;
             this.setAllPairsButton.Anchor = AnchorStyles.Bottom | AnchorStyles.Right;
             this.setAllPairsButton.Location = new Point(0xd3, 0x116);
-            this.setAllPairsButton.Name = EncodedStrings.Get(36863);
+            this.setAllPairsButton.Name = TF.L(36863);
             this.setAllPairsButton.Size = new Size(0x88, 0x19);
             this.setAllPairsButton.TabIndex = 6;
-            this.setAllPairsButton.Text = EncodedStrings.Get(36888);
+            this.setAllPairsButton.Text = TF.L(36888);
             this.setAllPairsButton.Click += new EventHandler(this.SetAllPairsButton_Click);
             base.AutoScaleDimensions = new SizeF(6f, 13f);
             base.AutoScaleMode = AutoScaleMode.Font;
             base.Controls.Add(this.splitContainer);
-            base.Name = EncodedStrings.Get(36911);
+            base.Name = TF.L(36911);
             base.Size = new Size(0x2ec, 0x1dc);
             base.Load += new EventHandler(this.RoomPairCrtl_Load);
             base.Layout += new LayoutEventHandler(this.RoomPairCrtl_Layout);

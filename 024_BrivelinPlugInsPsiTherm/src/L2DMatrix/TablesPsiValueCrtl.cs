@@ -126,10 +126,10 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 				if (cb == null)
 					return;
 
-				PsiValueSetDialog psiValueDialog = PsiValueSetDialog.FindPsiValueSetDialog(this);
+				PsiDetailView psiValueDialog = PsiDetailView.FromControl(this);
 				if (psiValueDialog == null) return;
 
-				L2DRoomMatrix matr = psiValueDialog.PsiCaller.PsiProps.RoomMatrix;
+				L2DRoomMatrix matr = psiValueDialog.PsiDetailElement.PsiProps.RoomMatrix;
 
 				int idx = cb.ValueList.SelectedIndex;
 				if (idx < 0) return;
@@ -148,7 +148,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 					sectionElemProps = psiData.L2dUValueList[row];
 
 
-				UValueSectionElement sectionElem = psiValueDialog.BoundaryElementList[idx]
+				UValueSectionElement sectionElem = psiValueDialog.UValueSectionElementList[idx]
 					as UValueSectionElement;
 
 				sectionElemProps.name = cb.ValueList.SelectedItem.ToString();
@@ -203,11 +203,11 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 				if (cb == null)
 					return;
 
-				PsiValueSetDialog psiValueDialog = PsiValueSetDialog.FindPsiValueSetDialog(this);
+				PsiDetailView psiValueDialog = PsiDetailView.FromControl(this);
 				if (psiValueDialog == null)
 					return;
 
-				L2DRoomMatrix psiMatr = psiValueDialog.PsiCaller.PsiProps.RoomMatrix;
+				L2DRoomMatrix psiMatr = psiValueDialog.PsiDetailElement.PsiProps.RoomMatrix;
 
 				int addedFactorIdx = cb.ValueList.SelectedIndex;
 				if (addedFactorIdx < 0)
@@ -239,7 +239,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 				// The combo index is used directly as an index into BoundaryElementList. This
 				// holds because RefreshUValueSectionList fills the combo items in that list's
 				// order.
-				UValueSectionElement sectionElem = psiValueDialog.BoundaryElementList[
+				UValueSectionElement sectionElem = psiValueDialog.UValueSectionElementList[
 					addedFactorIdx] as UValueSectionElement;
 
 				sectionElemProps.name = cb.ValueList.SelectedItem.ToString();
@@ -290,7 +290,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 		{
 			try
 			{
-				PsiValueSetDialog psiValueDialog = PsiValueSetDialog.FindPsiValueSetDialog(this);
+				PsiDetailView psiValueDialog = PsiDetailView.FromControl(this);
 				if (psiValueDialog == null)
 				{
 					return;
@@ -355,7 +355,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 		{
 			try
 			{
-				PsiValueSetDialog psiValueDialog = PsiValueSetDialog.FindPsiValueSetDialog(this);
+				PsiDetailView psiValueDialog = PsiDetailView.FromControl(this);
 				if (psiValueDialog == null)
 				{
 					return;
@@ -363,7 +363,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 
 				cmbQuerschnittName.ValueList.ValueListItems.Clear();
 
-				IIBaseObjectEnumerator it = psiValueDialog.BoundaryElementList.GetEnumerator();
+				IIBaseObjectEnumerator it = psiValueDialog.UValueSectionElementList.GetEnumerator();
 				while (it.MoveNext())
 				{
 					UValueSectionElement boundProps = it.Current as UValueSectionElement;
@@ -450,7 +450,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 				if (onTop == false)
 					return;
 
-				PsiValueSetDialog psiValueDialog = PsiValueSetDialog.FindPsiValueSetDialog(this);
+				PsiDetailView psiValueDialog = PsiDetailView.FromControl(this);
 				if (psiValueDialog == null)
 					return;
 
@@ -458,10 +458,10 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 				if (psiUI == null)
 					return;
 
-				L2DRoomMatrix psiMatrix = psiValueDialog.PsiCaller.PsiProps.RoomMatrix;
+				L2DRoomMatrix psiMatrix = psiValueDialog.PsiDetailElement.PsiProps.RoomMatrix;
 
 				{
-					IIBaseObjectEnumerator it = psiValueDialog.RoomElementList.GetEnumerator();
+					IIBaseObjectEnumerator it = psiValueDialog.BoundaryElementList.GetEnumerator();
 					while (it.MoveNext())
 					{
 						BoundaryElement bound = it.Current as BoundaryElement;
@@ -470,7 +470,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 				}
 
 				{
-					IIBaseObjectEnumerator it = psiValueDialog.BoundaryElementList.GetEnumerator();
+					IIBaseObjectEnumerator it = psiValueDialog.UValueSectionElementList.GetEnumerator();
 					while (it.MoveNext())
 					{
 						UValueSectionElement sect = it.Current as UValueSectionElement;
@@ -485,7 +485,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 				{
 					int roomLoc = psiMatrix.RoomList[l2dij.i].RoomID;
 					{
-						IIBaseObjectEnumerator it = psiValueDialog.RoomElementList.GetEnumerator();
+						IIBaseObjectEnumerator it = psiValueDialog.BoundaryElementList.GetEnumerator();
 						while (it.MoveNext())
 						{
 							BoundaryElement bound = it.Current as BoundaryElement;
@@ -510,7 +510,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 						NeigIdList[l2dij.j];
 
 					{
-						IIBaseObjectEnumerator it = psiValueDialog.RoomElementList.GetEnumerator();
+						IIBaseObjectEnumerator it = psiValueDialog.BoundaryElementList.GetEnumerator();
 						while (it.MoveNext())
 						{
 							BoundaryElement bound = it.Current as BoundaryElement;
@@ -526,7 +526,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 				}
 
 				{
-					IIBaseObjectEnumerator it = psiValueDialog.RoomElementList.GetEnumerator();
+					IIBaseObjectEnumerator it = psiValueDialog.BoundaryElementList.GetEnumerator();
 					while (it.MoveNext())
 					{
 						BoundaryElement bound = it.Current as BoundaryElement;
@@ -542,7 +542,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 				}
 
 				{
-					IIBaseObjectEnumerator it = psiValueDialog.BoundaryElementList.GetEnumerator();
+					IIBaseObjectEnumerator it = psiValueDialog.UValueSectionElementList.GetEnumerator();
 					while (it.MoveNext())
 					{
 						UValueSectionElement sect = it.Current as UValueSectionElement;
@@ -591,11 +591,11 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 			if (cpNumberFormatInfo.IsReadOnly == false)
 				cpNumberFormatInfo.NumberDecimalDigits = 4;
 
-			PsiValueSetDialog psiValueDialog = PsiValueSetDialog.FindPsiValueSetDialog(this);
+			PsiDetailView psiValueDialog = PsiDetailView.FromControl(this);
 			if (psiValueDialog == null)
 				return;
 
-			L2DRoomMatrix psiMatrix = psiValueDialog.PsiCaller.PsiProps.RoomMatrix;
+			L2DRoomMatrix psiMatrix = psiValueDialog.PsiDetailElement.PsiProps.RoomMatrix;
 
 			double l2dSum = psiData.CalcSumL2Dij(psiMatrix);
 			double uSum = psiData.CalcSumUVal_UxLxF();
@@ -643,11 +643,11 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 			lbDelta_Value.Visible = bEnabled;
 		}
 
-		private void UpdateDataInUValueTable(PsiValueSetDialog psiValueDialog)
+		private void UpdateDataInUValueTable(PsiDetailView psiValueDialog)
 		{
 			try
 			{
-				L2DRoomMatrix psiMatrix = psiValueDialog.PsiCaller.PsiProps.RoomMatrix;
+				L2DRoomMatrix psiMatrix = psiValueDialog.PsiDetailElement.PsiProps.RoomMatrix;
 
 				UpdateUiDataInLenFxLTable(psiValueDialog);
 				UpdateUiDataInUValueTable(psiValueDialog);
@@ -663,7 +663,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 		/// trailing new-row, which gets the append caption. The value is -HeatFlow * deltaT *
 		/// factor. For example, a heat flow of -0.5, deltaT 20 and factor 1 give 10.
 		/// </summary>
-		private void UpdateUiDataInLenFxLTable(PsiValueSetDialog psiValueDialog)
+		private void UpdateUiDataInLenFxLTable(PsiDetailView psiValueDialog)
 		{
 			try
 			{
@@ -672,7 +672,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 				if (cpNumberFormatInfo.IsReadOnly == false)
 					cpNumberFormatInfo.NumberDecimalDigits = 4;
 
-				L2DRoomMatrix psiMatrix = psiValueDialog.PsiCaller.PsiProps.RoomMatrix;
+				L2DRoomMatrix psiMatrix = psiValueDialog.PsiDetailElement.PsiProps.RoomMatrix;
 
 				tableL2D.Rows.Clear();
 
@@ -750,7 +750,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 		/// Rebuilds the U-value table from psiData.L2dUValueList. Each row sum is U * L * F; for
 		/// example, 0.3 * 4 * 0.5 = 0.6. User-edited length and factor cells are drawn in red.
 		/// </summary>
-		private void UpdateUiDataInUValueTable(PsiValueSetDialog psiValueDialog)
+		private void UpdateUiDataInUValueTable(PsiDetailView psiValueDialog)
 		{
 			NumberFormatInfo cpNumberFormatInfo = System.Threading.Thread.CurrentThread.
 				CurrentCulture.NumberFormat;
@@ -822,7 +822,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 					return;
 				}
 
-				PsiValueSetDialog psiValueDialog = PsiValueSetDialog.FindPsiValueSetDialog(this);
+				PsiDetailView psiValueDialog = PsiDetailView.FromControl(this);
 				if (psiValueDialog == null)
 				{
 					return;
@@ -872,7 +872,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 		{
 			try
 			{
-				PsiValueSetDialog psiValueDialog = PsiValueSetDialog.FindPsiValueSetDialog(this);
+				PsiDetailView psiValueDialog = PsiDetailView.FromControl(this);
 				if (psiValueDialog == null)
 				{
 					return;
@@ -890,7 +890,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 
 
 					FormRoomMatrix l2dValueDlg = new FormRoomMatrix(
-						psiValueDialog.PsiCaller.PsiProps.RoomMatrix);
+						psiValueDialog.PsiDetailElement.PsiProps.RoomMatrix);
 
 					DialogResult dlgResult = l2dValueDlg.ShowDialog();
 					if (l2dValueDlg.L2dValueOK == true)
@@ -908,7 +908,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 
 						DataGridViewRow aRow = tableL2D.Rows[e.RowIndex];
 
-						L2DRoomData l2dRoomData = psiValueDialog.PsiCaller.PsiProps.RoomMatrix.
+						L2DRoomData l2dRoomData = psiValueDialog.PsiDetailElement.PsiProps.RoomMatrix.
 							RoomList[l2dValueDlg.IndI];
 
 						int roomId = l2dRoomData.RoomID;
@@ -1035,8 +1035,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 				TextCalculatorResult res = TextCalculatorResult.Ok;
 				if (e.ColumnIndex == 2)
 				{
-					PsiValueSetDialog psiValueDialog = PsiValueSetDialog.
-						FindPsiValueSetDialog(this);
+					PsiDetailView psiValueDialog = PsiDetailView.FromControl(this);
 					if (psiValueDialog == null)
 						return;
 
@@ -1076,7 +1075,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 		{
 			try
 			{
-				PsiValueSetDialog psiValueDialog = PsiValueSetDialog.FindPsiValueSetDialog(this);
+				PsiDetailView psiValueDialog = PsiDetailView.FromControl(this);
 				if (psiValueDialog == null)
 				{
 					return;
@@ -1166,8 +1165,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 				TextCalculatorResult res = TextCalculatorResult.Ok;
 				if (e.ColumnIndex == 2 || e.ColumnIndex == 3)
 				{
-					PsiValueSetDialog psiValueDialog = PsiValueSetDialog.
-						FindPsiValueSetDialog(this);
+					PsiDetailView psiValueDialog = PsiDetailView.FromControl(this);
 					if (psiValueDialog == null)
 						return;
 

@@ -17,6 +17,7 @@ using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyAEC.Materials;
 using Brivelin.PrilaZo;
+using A;
 
 namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 	public class WallSolePage1Crtl : UserControl {
@@ -31,7 +32,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 		private UltraGroupBox ultraGroupBoxMaterials;
 		private DataGridView dataGrid1;
 		private UltraGroupBox ultraGroupBoxSchematic;
-		private SchematicView cv1;
+		private L2DView cv1;
 		private UltraGroupBox ultraGroupBoxInfo;
 		private UltraTextEditor ultraTextEditor1;
 		private DataGridViewCheckBoxColumn colOnEarth;
@@ -44,7 +45,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 
 		public WallSolePage1Crtl() {
 			InitializeComponent();
-			cv1.SchemLoaded += new SchematicView.SchemLoadedHandler(cv1_SchemLoaded);
+			cv1.PMEventHandler += new L2DView.PMEvent(InitVisibilities);
 
 		}
 
@@ -135,7 +136,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 		/// <summary>
 		/// fill datagrid with content
 		/// </summary>
-		void FillControlData(L2DDataContainer dv) {
+		void FillControlData(PsiDetailView dv) {
 			try {
 				// The current thread's NumberFormat is changed in place when writable. Every later
 				// number format on this thread then defaults to 3 decimals, not only this grid.
@@ -208,7 +209,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 						el.TempFillSchematic = boolValue;
 						// Each tagged element is re-added before a single Refresh, so ticked parts
 						// are filled and unticked ones are not.
-						this.cv1.AddDrawingElement(el as BaseObject);
+						this.cv1.View2DInserted(el as BaseObject);
 					}
 				} // foreach
 				this.cv1.Refresh();
@@ -236,7 +237,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 				}
 
 				// get datacontainer		
-				L2DDataContainer dv = L2DDataContainer.FromControl(this);
+				PsiDetailView dv = PsiDetailView.FromControl(this);
 				if (dv == null) {
 					return;
 				}
@@ -281,10 +282,10 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			}
 
 			// draw superelements for checking of boundaries
-			L2DDataContainer dv = L2DDataContainer.FromControl(this);
+			PsiDetailView dv = PsiDetailView.FromControl(this);
 			if (dv != null) {                                                                 
 				PsiColorProperties ceP = new PsiColorProperties(typeof(PsiColorElement), LayerNr.EinlagigeBauteileL2D);
-				m_CE = new PsiColorElement(((BaseObject)dv.Schematic).Document, ceP);
+				m_CE = new PsiColorElement(dv.PsiDetailElement.Document, ceP);
 				// View-specific, so the highlight element belongs to this view only.
 				m_CE.IsViewSpecific = true;
 
@@ -359,7 +360,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			this.colWidth = new DataGridViewTextBoxColumn();
 			this.colHeight = new DataGridViewTextBoxColumn();
 			this.colMaterial = new DataGridViewTextBoxColumn();
-			this.cv1 = new SchematicView();
+			this.cv1 = new L2DView();
 			this.splitContainer1.Panel1.SuspendLayout();
 			this.splitContainer1.Panel2.SuspendLayout();
 			this.splitContainer1.SuspendLayout();
@@ -378,7 +379,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			this.splitContainer1.Dock = DockStyle.Fill;
 			this.splitContainer1.FixedPanel = FixedPanel.Panel1;
 			this.splitContainer1.Location = new Point(0, 0);
-			this.splitContainer1.Name = StringTable.Get(33650);
+			this.splitContainer1.Name = TF.L(33650);
 			this.splitContainer1.Panel1.Controls.Add(this.ultraGroupBoxInfo);
 			this.splitContainer1.Panel1.Controls.Add(this.ultraGroupBoxMaterials);
 			this.splitContainer1.Panel2.Controls.Add(this.ultraGroupBoxSchematic);
@@ -392,17 +393,17 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			this.ultraGroupBoxInfo.Anchor = AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Right;
 			this.ultraGroupBoxInfo.Controls.Add(this.ultraTextEditor1);
 			this.ultraGroupBoxInfo.Location = new Point(6, 3);
-			this.ultraGroupBoxInfo.Name = StringTable.Get(33681);
+			this.ultraGroupBoxInfo.Name = TF.L(33681);
 			this.ultraGroupBoxInfo.Size = new Size(324, 114);
 			this.ultraGroupBoxInfo.TabIndex = 4;
-			this.ultraGroupBoxInfo.Text = StringTable.Get(33696);
+			this.ultraGroupBoxInfo.Text = TF.L(33696);
 			// 
 			// ultraTextEditor1
 			// 
 			this.ultraTextEditor1.Dock = DockStyle.Fill;
 			this.ultraTextEditor1.Location = new Point(3, 16);
 			this.ultraTextEditor1.Multiline = true;
-			this.ultraTextEditor1.Name = StringTable.Get(33711);
+			this.ultraTextEditor1.Name = TF.L(33711);
 			this.ultraTextEditor1.ReadOnly = true;
 			this.ultraTextEditor1.Size = new Size(318, 95);
 			this.ultraTextEditor1.TabIndex = 0;
@@ -412,10 +413,10 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			this.ultraGroupBoxMaterials.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
 			this.ultraGroupBoxMaterials.Controls.Add(this.dataGrid1);
 			this.ultraGroupBoxMaterials.Location = new Point(6, 123);
-			this.ultraGroupBoxMaterials.Name = StringTable.Get(33932);
+			this.ultraGroupBoxMaterials.Name = TF.L(33932);
 			this.ultraGroupBoxMaterials.Size = new Size(327, 347);
 			this.ultraGroupBoxMaterials.TabIndex = 1;
-			this.ultraGroupBoxMaterials.Text = StringTable.Get(36936);
+			this.ultraGroupBoxMaterials.Text = TF.L(36936);
 			// 
 			// dataGrid1
 			// 
@@ -427,7 +428,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 				this.colMaterial});
 			this.dataGrid1.Dock = DockStyle.Fill;
 			this.dataGrid1.Location = new Point(3, 16);
-			this.dataGrid1.Name = StringTable.Get(33513);
+			this.dataGrid1.Name = TF.L(33513);
 			this.dataGrid1.RowHeadersBorderStyle = DataGridViewHeaderBorderStyle.None;
 			this.dataGrid1.RowHeadersVisible = false;
 			this.dataGrid1.Size = new Size(321, 328);
@@ -441,16 +442,16 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			this.ultraGroupBoxSchematic.Controls.Add(this.cv1);
 			this.ultraGroupBoxSchematic.Dock = DockStyle.Fill;
 			this.ultraGroupBoxSchematic.Location = new Point(0, 0);
-			this.ultraGroupBoxSchematic.Name = StringTable.Get(33338);
+			this.ultraGroupBoxSchematic.Name = TF.L(33338);
 			this.ultraGroupBoxSchematic.Size = new Size(408, 476);
 			this.ultraGroupBoxSchematic.TabIndex = 2;
-			this.ultraGroupBoxSchematic.Text = StringTable.Get(33359);
+			this.ultraGroupBoxSchematic.Text = TF.L(33359);
 			// 
 			// colOnEarth
 			// 
 			this.colOnEarth.FillWeight = 50F;
-			this.colOnEarth.HeaderText = StringTable.Get(36977);
-			this.colOnEarth.Name = StringTable.Get(36994);
+			this.colOnEarth.HeaderText = TF.L(36977);
+			this.colOnEarth.Name = TF.L(36994);
 			this.colOnEarth.Resizable = DataGridViewTriState.True;
 			this.colOnEarth.SortMode = DataGridViewColumnSortMode.Automatic;
 			this.colOnEarth.Width = 61;
@@ -458,23 +459,23 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			// colWidth
 			// 
 			this.colWidth.FillWeight = 50F;
-			this.colWidth.HeaderText = StringTable.Get(37007);
-			this.colWidth.Name = StringTable.Get(37020);
+			this.colWidth.HeaderText = TF.L(37007);
+			this.colWidth.Name = TF.L(37020);
 			this.colWidth.Width = 50;
 			// 
 			// colHeight
 			// 
 			this.colHeight.FillWeight = 50F;
-			this.colHeight.HeaderText = StringTable.Get(37037);
-			this.colHeight.Name = StringTable.Get(37046);
+			this.colHeight.HeaderText = TF.L(37037);
+			this.colHeight.Name = TF.L(37046);
 			this.colHeight.Width = 50;
 			// 
 			// colMaterial
 			// 
 			this.colMaterial.AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells;
 			this.colMaterial.FillWeight = 250F;
-			this.colMaterial.HeaderText = StringTable.Get(26760);
-			this.colMaterial.Name = StringTable.Get(37065);
+			this.colMaterial.HeaderText = TF.L(26760);
+			this.colMaterial.Name = TF.L(37065);
 			this.colMaterial.Resizable = DataGridViewTriState.True;
 			this.colMaterial.SortMode = DataGridViewColumnSortMode.NotSortable;
 			this.colMaterial.Width = 41;
@@ -484,7 +485,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			this.cv1.BackColor = Color.White;
 			this.cv1.Dock = DockStyle.Fill;
 			this.cv1.Location = new Point(3, 16);
-			this.cv1.Name = StringTable.Get(33376);
+			this.cv1.Name = TF.L(33376);
 			this.cv1.Size = new Size(402, 457);
 			this.cv1.TabIndex = 0;
 			// 
@@ -493,7 +494,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			this.AutoScaleDimensions = new SizeF(6F, 13F);
 			this.AutoScaleMode = AutoScaleMode.Font;
 			this.Controls.Add(this.splitContainer1);
-			this.Name = StringTable.Get(37080);
+			this.Name = TF.L(37080);
 			this.Size = new Size(748, 476);
 			this.Layout += new LayoutEventHandler(this.cv1_1D_Loaded);
 			this.splitContainer1.Panel1.ResumeLayout(false);
