@@ -3826,7 +3826,8 @@ namespace Brivelin.CyCore
             On = CreateItem,
             OpenEntry = CreateItem,
             // names of another version 024 uses
-            _NoMode = None
+            _NoMode = None,
+            Off = None
         }
     }
 }

@@ -1,6 +1,7 @@
 namespace Brivelin.PlugIns.PsiTherm
 {
     using Brivelin.CyCore;
+    using Brivelin.CyCore.Collections;
     using Brivelin.CyCore.Graphics2D;
     using Brivelin.CyCore.Licensing;
     using Brivelin.CyCore.PlugIn;
@@ -38,24 +39,24 @@ namespace Brivelin.PlugIns.PsiTherm
 			try
 			{
 				// Stored first so the static instance is set even if a later step throws.
-				PsiTherm.m_plugInInstance = this;
+				PsiTherm.psiTherm = this;
 
-				m_strProfessionalization = Application.PlugInHost.GetPluginDataString(this);
+				ai = Application.PlugInHost.GetPluginDataString(this);
 				// The plug-in data string is optional. Without it a built-in default is used. When
 				// present, it is upper-cased so the IndexOf checks below match regardless of the
 				// case it was stored in.
-				if(m_strProfessionalization == null)
+				if(ai == null)
 				{
-					m_strProfessionalization = C3D.CS.CH(1);
+					ai = C3D.CS.CH(1);
 				}
 				else
 				{
-					m_strProfessionalization = m_strProfessionalization.ToUpper();
+					ai = ai.ToUpper();
 				}
 
 				// This is a plain substring test, so the key may appear anywhere in the data
 				// string, not only as a whole token.
-				if(m_strProfessionalization.IndexOf(C3D.CS.CH(4)) > -1)
+				if(ai.IndexOf(C3D.CS.CH(4)) > -1)
 				{
 					this.m_bIsISO = true;
 				}
@@ -65,19 +66,19 @@ namespace Brivelin.PlugIns.PsiTherm
 				// The document and view events are wired before the host reference is stored. The
 				// ApplicationClosing and MDIParentTool subscriptions below depend on this.plugInHost
 				// being assigned first.
-				Application.DocManager.DocumentCreated += new DocumentEventHandler(this.OnDocumentCreated);
-				Application.DocManager.DocumentBeforeWriting += new DocumentEventHandler(this.OnDocumentBeforeWriting);
-				Application.DocManager.ActiveDocumentChanged += new DocumentEventHandler(this.OnActiveDocumentChanged);
-				Application.DocManager.ActiveViewChanged += new ViewEventHandler(this.OnActiveViewChanged);
-				Application.DocManager.ViewVisibilityChanged += new ViewEventHandler(this.OnViewVisibilityChanged);
-				Application.DocManager.DocumentLoaded += new DocumentEventHandler(this.OnDocumentLoaded);
-				Application.DocManager.DocumentWritten += new DocumentEventHandler(this.OnDocumentWritten);
-				Application.DocManager.DocumentWriting += new DocumentCancelEventHandler(this.OnDocumentWriting);
-				Application.DocManager.DocumentDeserialized += new DocumentEventHandler(this.OnDocumentDeserialized);
+				Application.DocManager.DocumentCreated += new DocumentEventHandler(this.MyPsiTherm_EndNew);
+				Application.DocManager.DocumentBeforeWriting += new DocumentEventHandler(this.MyPsiTherm_BeginSave);
+				Application.DocManager.ActiveDocumentChanged += new DocumentEventHandler(this.M);
+				Application.DocManager.ActiveViewChanged += new ViewEventHandler(this.MyPsiTherm_ViewActivated);
+				Application.DocManager.ViewVisibilityChanged += new ViewEventHandler(this.MyPsiTherm_ViewDeactivate);
+				Application.DocManager.DocumentLoaded += new DocumentEventHandler(this.P);
+				Application.DocManager.DocumentWritten += new DocumentEventHandler(this.L);
+				Application.DocManager.DocumentWriting += new DocumentCancelEventHandler(this.L);
+				Application.DocManager.DocumentDeserialized += new DocumentEventHandler(this.MyPsiTherm_SetFilename);
 				this.plugInHost = plugInHost;
-				this.plugInHost.ApplicationClosing += new ApplicationClosingEventHandler(this.OnApplicationAboutToClose);
-				this.plugInHost.MDIParentTool += new MDIParentToolEventHandler(this.OnMDIParentTool);
-				BaseProperties.AddingDialogPages += new AddDialogPagesEventHandler(this.OnAddingDialogPages);
+				this.plugInHost.ApplicationClosing += new ApplicationClosingEventHandler(this.MyPsiTherm_BeginSaveVersion);
+				this.plugInHost.MDIParentTool += new MDIParentToolEventHandler(this.MyPsiTherm_Toolbar);
+				BaseProperties.AddingDialogPages += new AddDialogPagesEventHandler(this.MyPsiTherm_AddDialogPages);
 
 				// Add variables to the global text variables
 				TextVariableList textVariables = DrawUtil.GlobalTextVariables;
@@ -105,7 +106,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				if (!version.IsDemo)
 				{
 					// Check whether the Dongle was initialized (and retrieve the license data).
-					bool bInitSuccessful = SevLockHelper.InitializeAccess(C3D.CS.CH(635), m_PW);
+					bool bInitSuccessful = SevLockHelper.InitializeAccess(C3D.CS.CH(635), MB);
 					// The licence must be registered (1) and not expired (0). Anything else aborts
 					// Initialize before any tool, style or menu entry is registered.
 					if (SevLockApi.IsRegistered() != 1 || SevLockApi.HasExpired() != 0)
@@ -118,7 +119,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				// keeps whatever IsViewer the host set.
 				if (version.IsDemo)
 				{
-					if (m_strProfessionalization.IndexOf(C3D.CS.CH(652)) > -1)
+					if (ai.IndexOf(C3D.CS.CH(652)) > -1)
 					{
 						Application.Version.IsViewer = true;
 					}
@@ -142,20 +143,20 @@ namespace Brivelin.PlugIns.PsiTherm
 				const long MAX_ELEMENTS_WITH_CURVE = 25000; // max number of elements in model to choose curve function
 
 				// Only levels 0 and 2 to 5 set a limit. Level 1 and levels above 5 keep whatever
-				// m_nMaxElementsInModel already held.
+				// maxCount already held.
 				switch (m_nProfessionalization)
 				{
 					case 2L:
 					case 3L:
 					case 4L: 
 					{ 
-						m_nMaxElementsInModel = MAX_ELEMENTS_WITH_CURVE; 
+						maxCount = MAX_ELEMENTS_WITH_CURVE; 
 						break;
 					}
 					case 0L:
 					case 5L:
 					{ 
-						m_nMaxElementsInModel = MAX_ELEMENTS; 
+						maxCount = MAX_ELEMENTS; 
 						break;
 					}
 				}
@@ -168,7 +169,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				// Add PlugIn-Tools to new category
 				this.categoryToolsData = new CategoryToolsData(new Guid(C3D.CS.CH(694)));
 				this.categoryToolsData.CategoryPlugIn = this;
-				this.categoryToolsData.CategoryAndToolsImageList = m_plugInDetailsCategoryImageList;
+				this.categoryToolsData.CategoryAndToolsImageList = plugInImages;
 				this.categoryToolsData.CategoryImageIndex = imgIndexProjectionTB;
 				this.categoryToolsData.CategoryName = ResourceHelper.GetString(C3D.CS.CH(771));
 				this.categoryToolsData.CategoryToolTipText = this.categoryToolsData.CategoryName;
@@ -203,7 +204,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawRect2D.ToolName = ResourceHelper.GetString(C3D.CS.CH(1113));
 				toolDrawRect2D.ToolTipText = toolDrawRect2D.ToolName;
 				toolDrawRect2D.ToolImageIndex = imgIndexDraw2DRect;
-				toolDrawRect2D.ToolClickHandler = new ToolClickEventHandler(PsiTherm.toolDrawRect2D_Click);
+				toolDrawRect2D.ToolClickHandler = new ToolClickEventHandler(PsiTherm.MySuperTool_SetupRect);
 				toolDrawSectionToolbar.SubOrHowTools.Add(toolDrawRect2D);
 
 				// Drawing polynomial
@@ -222,7 +223,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawPoly2D.ToolName = ResourceHelper.GetString(C3D.CS.CH(1337));
 				toolDrawPoly2D.ToolTipText = toolDrawPoly2D.ToolName;
 				toolDrawPoly2D.ToolImageIndex = imgIndexDraw2DPoly;
-				toolDrawPoly2D.ToolClickHandler = new ToolClickEventHandler(PsiTherm.toolDrawPoly2D_Click);
+				toolDrawPoly2D.ToolClickHandler = new ToolClickEventHandler(PsiTherm.MySuperTool_SetupPolygon);
 				int iIndexDraw2DPoly = toolDrawPolynomial.SubOrHowTools.Add(toolDrawPoly2D);
 
 				// Draw CrossSection Toolbar
@@ -243,7 +244,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawCrossSec2D.ToolName = ResourceHelper.GetString(C3D.CS.CH(1453));
 				toolDrawCrossSec2D.ToolTipText = toolDrawCrossSec2D.ToolName;
 				toolDrawCrossSec2D.ToolImageIndex = imgIndexDrawSectionCrossToolbar;
-				toolDrawCrossSec2D.ToolClickHandler = new ToolClickEventHandler(drawCrossSecellipse);
+				toolDrawCrossSec2D.ToolClickHandler = new ToolClickEventHandler(MySuperTool_SetupPSI_cross_section);
 				int iIndexPair = toolDrawCrossSectionToolbar.SubOrHowTools.Add(toolDrawCrossSec2D);
 
 				// Draw Heat Source Toolbar
@@ -262,7 +263,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawHeatSourceRect2D.ToolName = ResourceHelper.GetString(C3D.CS.CH(1756));
 				toolDrawHeatSourceRect2D.ToolTipText = toolDrawHeatSourceRect2D.ToolName;
 				toolDrawHeatSourceRect2D.ToolImageIndex = imgIndexDrawHeatSourceToolbarRect;
-				toolDrawHeatSourceRect2D.ToolClickHandler = new ToolClickEventHandler(toolDrawHeatSourceRect2D_Click);
+				toolDrawHeatSourceRect2D.ToolClickHandler = new ToolClickEventHandler(MySuperTool_SetupHeatBounary);
 				toolDrawHeatSourceToolbar.SubOrHowTools.Add(toolDrawHeatSourceRect2D);
 
 				// Boundary internal
@@ -282,7 +283,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawBoundaryPolylineInside.ToolName = ResourceHelper.GetString(C3D.CS.CH(1988));
 				toolDrawBoundaryPolylineInside.ToolTipText = toolDrawBoundaryPolylineInside.ToolName;
 				toolDrawBoundaryPolylineInside.ToolImageIndex = imgIndexDrawPolylineInsideToolbar;
-				toolDrawBoundaryPolylineInside.ToolClickHandler = new ToolClickEventHandler(toolDrawBoundaryPolylineInside_Click);
+				toolDrawBoundaryPolylineInside.ToolClickHandler = new ToolClickEventHandler(button_boundaryPolygon_pressed);
 				int iIndexBoundaryPolylineInside = toolDrawBoundary.SubOrHowTools.Add(toolDrawBoundaryPolylineInside);
 
 				ToolsData toolDrawBoundarySpline = new ToolsData(new Guid(C3D.CS.CH(2027)));
@@ -290,7 +291,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawBoundarySpline.ToolName = ResourceHelper.GetString(C3D.CS.CH(2104));
 				toolDrawBoundarySpline.ToolTipText = toolDrawBoundarySpline.ToolName;
 				toolDrawBoundarySpline.ToolImageIndex = imgIndexDrawSplineInsideToolbar;
-				toolDrawBoundarySpline.ToolClickHandler = new ToolClickEventHandler(toolDrawBoundarySplineInside_Click);
+				toolDrawBoundarySpline.ToolClickHandler = new ToolClickEventHandler(button_boundaryPolygon_pressed2);
 				int iIndexBoundarySplineInside = toolDrawBoundary.SubOrHowTools.Add(toolDrawBoundarySpline);
 
 				// Boundary external
@@ -308,7 +309,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawBoundaryPolylineExternal.ToolName = ResourceHelper.GetString(C3D.CS.CH(1988));
 				toolDrawBoundaryPolylineExternal.ToolTipText = toolDrawBoundaryPolylineExternal.ToolName;
 				toolDrawBoundaryPolylineExternal.ToolImageIndex = imgIndexDrawPolylineInsideToolbar;
-				toolDrawBoundaryPolylineExternal.ToolClickHandler = new ToolClickEventHandler(toolDrawBoundaryPolylineExtern_Click);
+				toolDrawBoundaryPolylineExternal.ToolClickHandler = new ToolClickEventHandler(MySuperTool_InsertBoundaryNPoint2);
 				int iIndexBoundaryPolylineExternal = toolDrawBoundaryExternal.SubOrHowTools.Add(toolDrawBoundaryPolylineExternal);
 
 				ToolsData toolDrawBoundarySplineExternal = new ToolsData(new Guid(C3D.CS.CH(2338)));
@@ -316,7 +317,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawBoundarySplineExternal.ToolName = ResourceHelper.GetString(C3D.CS.CH(2104));
 				toolDrawBoundarySplineExternal.ToolTipText = toolDrawBoundaryPolylineExternal.ToolName;
 				toolDrawBoundarySplineExternal.ToolImageIndex = imgIndexDrawSplineInsideToolbar;
-				toolDrawBoundarySplineExternal.ToolClickHandler = new ToolClickEventHandler(toolDrawBoundarySplineExtern_Click);
+				toolDrawBoundarySplineExternal.ToolClickHandler = new ToolClickEventHandler(MySuperTool_InsertBoundaryNPoint9999);
 				int iIndexBoundarySplineExternal = toolDrawBoundaryExternal.SubOrHowTools.Add(toolDrawBoundarySplineExternal);
 
 				// Boundary free
@@ -334,7 +335,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawBoundaryPolylineFree.ToolName = ResourceHelper.GetString(C3D.CS.CH(1988));
 				toolDrawBoundaryPolylineFree.ToolTipText = toolDrawBoundaryPolylineFree.ToolName;
 				toolDrawBoundaryPolylineFree.ToolImageIndex = imgIndexDrawPolylineInsideToolbar;
-				toolDrawBoundaryPolylineFree.ToolClickHandler = new ToolClickEventHandler(toolDrawBoundaryPolylineFree_Click);
+				toolDrawBoundaryPolylineFree.ToolClickHandler = new ToolClickEventHandler(button_FreeboundaryPolygon_pressed);
 				int iIndexBoundaryPolylineFree = toolDrawBoundaryFree.SubOrHowTools.Add(toolDrawBoundaryPolylineFree);
 
 				ToolsData toolDrawBoundarySplineFree = new ToolsData(new Guid(C3D.CS.CH(2608)));
@@ -342,7 +343,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawBoundarySplineFree.ToolName = ResourceHelper.GetString(C3D.CS.CH(2104));
 				toolDrawBoundarySplineFree.ToolTipText = toolDrawBoundaryPolylineFree.ToolName;
 				toolDrawBoundarySplineFree.ToolImageIndex = imgIndexDrawSplineInsideToolbar;
-				toolDrawBoundarySplineFree.ToolClickHandler = new ToolClickEventHandler(toolDrawBoundarySplineFree_Click);
+				toolDrawBoundarySplineFree.ToolClickHandler = new ToolClickEventHandler(button_FreeboundaryPolygon_pressed2);
 				int iIndexBoundarySplineFree = toolDrawBoundaryFree.SubOrHowTools.Add(toolDrawBoundarySplineFree);
 
 				// Draw U-Value Section Toolbar
@@ -418,7 +419,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolDrawTemperatureText.ToolName = ResourceHelper.GetString(C3D.CS.CH(3362));
 				toolDrawTemperatureText.ToolTipText = toolDrawTemperatureText.ToolName;
 				toolDrawTemperatureText.ToolImageIndex = imgIndexTemperatureTB;
-				toolDrawTemperatureText.ToolClickHandler = new ToolClickEventHandler(drawTemperatureText);
+				toolDrawTemperatureText.ToolClickHandler = new ToolClickEventHandler(button_heatTempLabel_pressed);
 				int iIndexTemperture = toolDrawTemperatureToolbar.SubOrHowTools.Add(toolDrawTemperatureText);
 
 				// Printtemplates
@@ -437,7 +438,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolPrintTemplatesText.ToolName = ResourceHelper.GetString(C3D.CS.CH(3604));
 				toolPrintTemplatesText.ToolTipText = toolPrintTemplatesText.ToolName;
 				toolPrintTemplatesText.ToolImageIndex = imgIndexDraw2DRect;
-				toolPrintTemplatesText.ToolClickHandler = new ToolClickEventHandler(toolPrintTemplatesText_Click);
+				toolPrintTemplatesText.ToolClickHandler = new ToolClickEventHandler(button_heatPrintBox_pressed);
 				int iIndexPrintTemplatesText = toolPrintTemplates.SubOrHowTools.Add(toolPrintTemplatesText);
 
 				// Draw Colorbar
@@ -450,21 +451,21 @@ namespace Brivelin.PlugIns.PsiTherm
 				this.categoryToolsData.CategoryTools.Add(toolColorbar);
 
 				// Draw Colorbar
-				m_toolDrawColorbar = new ToolsData(new Guid(C3D.CS.CH(3741)));
-				m_toolDrawColorbar.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
-				m_toolDrawColorbar.ToolName = ResourceHelper.GetString(C3D.CS.CH(3818));
-				m_toolDrawColorbar.ToolTipText = m_toolDrawColorbar.ToolName;
-				m_toolDrawColorbar.ToolImageIndex = imgIndexColorbarTB;
-				m_toolDrawColorbar.SubOrHowTools = new ToolsDataList();
-				m_toolDrawColorbar.AttachToBaseObjectType(typeof(ColorBarElement), (int)DRAWING_MODE.DEFAULTMODE);
-				int iIndexDrawColorbar = toolColorbar.SubOrHowTools.Add(m_toolDrawColorbar);
+				firstToolsData = new ToolsData(new Guid(C3D.CS.CH(3741)));
+				firstToolsData.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
+				firstToolsData.ToolName = ResourceHelper.GetString(C3D.CS.CH(3818));
+				firstToolsData.ToolTipText = firstToolsData.ToolName;
+				firstToolsData.ToolImageIndex = imgIndexColorbarTB;
+				firstToolsData.SubOrHowTools = new ToolsDataList();
+				firstToolsData.AttachToBaseObjectType(typeof(ColorBarElement), (int)DRAWING_MODE.DEFAULTMODE);
+				int iIndexDrawColorbar = toolColorbar.SubOrHowTools.Add(firstToolsData);
 				ToolsData toolDrawColorbarText = new ToolsData(new Guid(C3D.CS.CH(3857)));
 				toolDrawColorbarText.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
 				toolDrawColorbarText.ToolName = ResourceHelper.GetString(C3D.CS.CH(3934));
 				toolDrawColorbarText.ToolTipText = toolDrawColorbarText.ToolName;
 				toolDrawColorbarText.ToolImageIndex = imgIndexColorbarTB;
-				toolDrawColorbarText.ToolClickHandler = new ToolClickEventHandler(toolDrawColorbarText_ClickHandler);
-				m_toolDrawColorbar.SubOrHowTools.Add(toolDrawColorbarText);
+				toolDrawColorbarText.ToolClickHandler = new ToolClickEventHandler(button_drawTemperatureColorBar);
+				firstToolsData.SubOrHowTools.Add(toolDrawColorbarText);
 
 				// Editions 0, 4 and 5 keep the default colour bar toolbar. Every other level,
 				// including 1, 2, 3 and anything above 5, gets dropdowns.
@@ -478,27 +479,27 @@ namespace Brivelin.PlugIns.PsiTherm
 					{ 
 						toolColorbar.ToolBarSetting		= eToolBarSetting.dropdown;
 						toolDrawColorbarText.ToolBarSetting		= eToolBarSetting.dropdown;
-						m_toolDrawColorbar.ToolBarSetting	= eToolBarSetting.dropdown;						
+						firstToolsData.ToolBarSetting	= eToolBarSetting.dropdown;						
 						break;
 					}
 				}
 
 				// Draw Materiallegend
-				m_toolMaterialLegend = new ToolsData(new Guid(C3D.CS.CH(3965)));
-				m_toolMaterialLegend.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
-				m_toolMaterialLegend.ToolName = ResourceHelper.GetString(C3D.CS.CH(4042));
-				m_toolMaterialLegend.ToolTipText = m_toolMaterialLegend.ToolName;
-				m_toolMaterialLegend.ToolImageIndex = imgIndexMaterialLegend;
-				m_toolMaterialLegend.SubOrHowTools = new ToolsDataList();
-				m_toolMaterialLegend.AttachToBaseObjectType(typeof(MaterialLegendElement), (int)DRAWING_MODE.DEFAULTMODE);
-				int iIndexDrawMaterialLegend = toolColorbar.SubOrHowTools.Add(m_toolMaterialLegend);
+				secondToolsData = new ToolsData(new Guid(C3D.CS.CH(3965)));
+				secondToolsData.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
+				secondToolsData.ToolName = ResourceHelper.GetString(C3D.CS.CH(4042));
+				secondToolsData.ToolTipText = secondToolsData.ToolName;
+				secondToolsData.ToolImageIndex = imgIndexMaterialLegend;
+				secondToolsData.SubOrHowTools = new ToolsDataList();
+				secondToolsData.AttachToBaseObjectType(typeof(MaterialLegendElement), (int)DRAWING_MODE.DEFAULTMODE);
+				int iIndexDrawMaterialLegend = toolColorbar.SubOrHowTools.Add(secondToolsData);
 				ToolsData toolMaterialLegendText = new ToolsData(new Guid(C3D.CS.CH(4077)));
 				toolMaterialLegendText.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
 				toolMaterialLegendText.ToolName = ResourceHelper.GetString(C3D.CS.CH(4154));
-				toolMaterialLegendText.ToolTipText = m_toolMaterialLegend.ToolName;
+				toolMaterialLegendText.ToolTipText = secondToolsData.ToolName;
 				toolMaterialLegendText.ToolImageIndex = imgIndexMaterialLegend;
-				toolMaterialLegendText.ToolClickHandler = new ToolClickEventHandler(toolDrawMatLegendText_ClickHandler);
-				int iIndexDrawMaterialLegendText = m_toolMaterialLegend.SubOrHowTools.Add(toolMaterialLegendText);
+				toolMaterialLegendText.ToolClickHandler = new ToolClickEventHandler(button_drawMaterialLegend);
+				int iIndexDrawMaterialLegendText = secondToolsData.SubOrHowTools.Add(toolMaterialLegendText);
 
 				// The legends use a narrower exemption than the colour bar: only editions 0 and 5
 				// keep the default, so edition 4 gets dropdowns here.
@@ -509,28 +510,28 @@ namespace Brivelin.PlugIns.PsiTherm
 						break;
 					default:
 					{
-						m_toolMaterialLegend.ToolBarSetting = eToolBarSetting.dropdown;
+						secondToolsData.ToolBarSetting = eToolBarSetting.dropdown;
 						toolMaterialLegendText.ToolBarSetting = eToolBarSetting.dropdown;
 						break;
 					}
 				}
 
 				// Draw Boundarylegend
-				m_toolBoundaryLegend = new ToolsData(new Guid(C3D.CS.CH(4207)));
-				m_toolBoundaryLegend.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
-				m_toolBoundaryLegend.ToolName = ResourceHelper.GetString(C3D.CS.CH(4284));
-				m_toolBoundaryLegend.ToolTipText = m_toolBoundaryLegend.ToolName;
-				m_toolBoundaryLegend.ToolImageIndex = imgIndexBoundaryLegend;
-				m_toolBoundaryLegend.SubOrHowTools = new ToolsDataList();
-				m_toolBoundaryLegend.AttachToBaseObjectType(typeof(BoundaryLegendElement), (int)DRAWING_MODE.DEFAULTMODE);
-				int iIndexDrawBoundaryLegend = toolColorbar.SubOrHowTools.Add(m_toolBoundaryLegend);
+				thirdToolsData = new ToolsData(new Guid(C3D.CS.CH(4207)));
+				thirdToolsData.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
+				thirdToolsData.ToolName = ResourceHelper.GetString(C3D.CS.CH(4284));
+				thirdToolsData.ToolTipText = thirdToolsData.ToolName;
+				thirdToolsData.ToolImageIndex = imgIndexBoundaryLegend;
+				thirdToolsData.SubOrHowTools = new ToolsDataList();
+				thirdToolsData.AttachToBaseObjectType(typeof(BoundaryLegendElement), (int)DRAWING_MODE.DEFAULTMODE);
+				int iIndexDrawBoundaryLegend = toolColorbar.SubOrHowTools.Add(thirdToolsData);
 				ToolsData toolBoundaryLegendText = new ToolsData(new Guid(C3D.CS.CH(4319)));
 				toolBoundaryLegendText.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
 				toolBoundaryLegendText.ToolName = ResourceHelper.GetString(C3D.CS.CH(4396));
-				toolBoundaryLegendText.ToolTipText = m_toolBoundaryLegend.ToolName;
+				toolBoundaryLegendText.ToolTipText = thirdToolsData.ToolName;
 				toolBoundaryLegendText.ToolImageIndex = imgIndexBoundaryLegend;
-				toolBoundaryLegendText.ToolClickHandler = new ToolClickEventHandler(toolDrawBoundaryLegendText_ClickHandler);
-				m_toolBoundaryLegend.SubOrHowTools.Add(toolBoundaryLegendText);
+				toolBoundaryLegendText.ToolClickHandler = new ToolClickEventHandler(button_drawBoundaryLegend);
+				thirdToolsData.SubOrHowTools.Add(toolBoundaryLegendText);
 
 				switch (m_nProfessionalization)
 				{
@@ -539,7 +540,7 @@ namespace Brivelin.PlugIns.PsiTherm
 						break;
 					default:
 					{
-						m_toolBoundaryLegend.ToolBarSetting = eToolBarSetting.dropdown;
+						thirdToolsData.ToolBarSetting = eToolBarSetting.dropdown;
 						toolBoundaryLegendText.ToolBarSetting = eToolBarSetting.dropdown;
 						break;
 					}
@@ -558,7 +559,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				// with other Guids is created further down for the category. A ToolBarSetting
 				// applied to one set does not reach the other, which is why there are two matching
 				// switches.
-				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, m_plugInDetailsCategoryImageList, toolRenderMesh);
+				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, plugInImages, toolRenderMesh);
 
 				ToolsData toolRenderTemperatureMapMesh = new ToolsData(new Guid(C3D.CS.CH(4616)));
 				toolRenderTemperatureMapMesh.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -566,7 +567,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolRenderTemperatureMapMesh.ToolTipText = toolRenderTemperatureMapMesh.ToolName;
 				toolRenderTemperatureMapMesh.ToolImageIndex = imgIndexTemperaturePlot;
 				toolRenderTemperatureMapMesh.ToolClickHandler = new ToolClickEventHandler(RenderTemperatureMap);
-				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, m_plugInDetailsCategoryImageList, toolRenderTemperatureMapMesh);
+				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, plugInImages, toolRenderTemperatureMapMesh);
 
 				ToolsData toolRenderHeatflowColorbar = new ToolsData(new Guid(C3D.CS.CH(4734)));
 				toolRenderHeatflowColorbar.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -574,7 +575,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolRenderHeatflowColorbar.ToolTipText = toolRenderHeatflowColorbar.ToolName;
 				toolRenderHeatflowColorbar.ToolImageIndex = imgIndexHeatflowColorbar;
 				toolRenderHeatflowColorbar.ToolClickHandler = new ToolClickEventHandler(RenderHeat);
-				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, m_plugInDetailsCategoryImageList, toolRenderHeatflowColorbar);
+				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, plugInImages, toolRenderHeatflowColorbar);
 
 				ToolsData toolRenderHorizAverageValue = new ToolsData(new Guid(C3D.CS.CH(4852)));
 				toolRenderHorizAverageValue.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -582,7 +583,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolRenderHorizAverageValue.ToolTipText = toolRenderHorizAverageValue.ToolName;
 				toolRenderHorizAverageValue.ToolImageIndex = imgIndexRenderTool;
 				toolRenderHorizAverageValue.ToolClickHandler = new ToolClickEventHandler(renderHorizAverageValue);
-				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, m_plugInDetailsCategoryImageList, toolRenderHorizAverageValue);
+				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, plugInImages, toolRenderHorizAverageValue);
 
 				ToolsData toolNewRenderValue = new ToolsData(new Guid(C3D.CS.CH(4964)));
 				toolNewRenderValue.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -590,7 +591,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolNewRenderValue.ToolTipText = toolNewRenderValue.ToolName;
 				toolNewRenderValue.ToolImageIndex = imgIndexRenderWordIconTool;
 				toolNewRenderValue.ToolClickHandler = new ToolClickEventHandler(SaveRenderValues);
-				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, m_plugInDetailsCategoryImageList, toolNewRenderValue);
+				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, plugInImages, toolNewRenderValue);
 
 				// Same edition rule as the colour bar: 0, 4 and 5 are exempt. This switch covers
 				// only the modification toolbar instances.
@@ -861,7 +862,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				// The returned registry id is kept for later IO calls on this file type.
 				m_iOIdModuleSymbol = IOManager.IORegistry.Add(ioRegisterModule);
 
-				PlugInMenuEntry plugInMenuEntry2 = new PlugInMenuEntry(this, ResourceHelper.GetString(C3D.CS.CH(6390)), MenuCategories.Project, SubMenuCategories.PsiThermUserdefSectionLibrary, new MenuEntryEventHandler(this.plugInMenuEntrySectionLibrary_Click));
+				PlugInMenuEntry plugInMenuEntry2 = new PlugInMenuEntry(this, ResourceHelper.GetString(C3D.CS.CH(6390)), MenuCategories.Project, SubMenuCategories.PsiThermUserdefSectionLibrary, new MenuEntryEventHandler(this.L));
 				this.plugInHost.MenuAddEntry(plugInMenuEntry2);
 				PlugInMenuEntry plugInMenuEntry3 = new PlugInMenuEntry(this, ResourceHelper.GetString(C3D.CS.CH(6435)), MenuCategories.New, SubMenuCategories.New2, new MenuEntryEventHandler(this.plugInMenuEntryMirrored_Click));
 				this.plugInHost.MenuAddEntry(plugInMenuEntry3);
@@ -872,14 +873,14 @@ namespace Brivelin.PlugIns.PsiTherm
 				// Add Psi template
 				ProjectStartCategorie psiStartCategorie = new ProjectStartCategorie(ResourceHelper.GetString(C3D.CS.CH(6482)), 20, true);
 				// The template start category and the mirrored menu entry share the same handler.
-				psiStartCategorie.projectStartCategorieEventHandler += new Brivelin.CyCore.PlugIn.ProjectStartCategorieEventHandler(this.plugInMenuEntryMirrored_Click);
+				psiStartCategorie.projectStartCategorieEventHandler += new Brivelin.CyCore.PlugIn.ProjectStartCategorieEventHandler(this.StartPsiTherm);
 				this.plugInHost.AddProjectStartCategorie(psiStartCategorie);
 
 				// Only levels above 5 get the BB2 start category.
 				if (m_nProfessionalizationLevel > 5L)
 				{
 					ProjectStartCategorie psiStartCategorieBB2 = new ProjectStartCategorie(Brivelin.PlugIns.PsiTherm.Resources.Strings.strModuleTypBB2, 20, true);
-					psiStartCategorieBB2.projectStartCategorieEventHandler += new Brivelin.CyCore.PlugIn.ProjectStartCategorieEventHandler(this.plugInMenuEntry_Click);
+					psiStartCategorieBB2.projectStartCategorieEventHandler += new Brivelin.CyCore.PlugIn.ProjectStartCategorieEventHandler(this.StartModuleReference);
 					this.plugInHost.AddProjectStartCategorie(psiStartCategorieBB2);
 				}
 
@@ -888,7 +889,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				if (m_nProfessionalizationLevel > 4L)
 				{
 					ProjectStartCategorie psiStartCategoriePH = new ProjectStartCategorie(Brivelin.PlugIns.PsiTherm.Resources.Strings.strModuleTypOwn, 20, true);
-					psiStartCategoriePH.projectStartCategorieEventHandler += new Brivelin.CyCore.PlugIn.ProjectStartCategorieEventHandler(this.plugInMenuEntryOwn_Click);
+					psiStartCategoriePH.projectStartCategorieEventHandler += new Brivelin.CyCore.PlugIn.ProjectStartCategorieEventHandler(this.StartModuleRealGeometry);
 					this.plugInHost.AddProjectStartCategorie(psiStartCategoriePH);
 				}
 
@@ -897,8 +898,8 @@ namespace Brivelin.PlugIns.PsiTherm
 
 				// The table is read from XML at start-up. If that throws, the general handler only
 				// logs it.
-				m_U4108Table = new Boundary4108Table();
-				m_U4108Table.LoadFromXML();
+				bi = new Boundary4108Table();
+				bi.LoadFromXML();
 			}
 			catch (LicenseExpiredException)
 			{
@@ -911,7 +912,7 @@ namespace Brivelin.PlugIns.PsiTherm
                 // Only the stack trace is logged and nothing is rethrown. Every registration after
                 // the failing line is skipped, so the plug-in can come up with only some of its
                 // tools, styles or menu entries.
-                Logging.Log(this, e.StackTrace, LoggingType.ihsErrorFlag);
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
 			}
         }
 

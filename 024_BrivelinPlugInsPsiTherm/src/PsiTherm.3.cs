@@ -451,7 +451,7 @@ namespace Brivelin.PlugIns.PsiTherm
         double scale = args.scale;
         IView view;
         ViewMapGeo viewMap;
-        this.L(document, foil, scale, out view, out viewMap);
+        this.CreatePsiDetailView(document, foil, scale, out view, out viewMap);
         // ShowAll runs only when a geometric view map was produced.
         if(viewMap != null)
         {
@@ -826,7 +826,7 @@ namespace Brivelin.PlugIns.PsiTherm
               }
               if(colorElement == null)
               {
-                L(view2D.View, view2D.View.ViewMap as ViewMapGeo, detail, true);
+                InsertStandardElements(view2D.View, view2D.View.ViewMap as ViewMapGeo, detail, true);
               }
               foreach(IBaseObject child in view2D.BaseObjectList)
               {
@@ -866,8 +866,8 @@ namespace Brivelin.PlugIns.PsiTherm
       Image icon = new Bitmap(typeof(PsiTherm), TF.L(6812));
 
       bh = new PsiThermMainCrtl();
-      bh.OnChangeDrawingProperties += new PsiThermEvents.OnChangeDrawingPropertiesEventHandler(L);
-      bh.OnChangeCalculateProperties += new PsiThermEvents.OnChangeCalculatePropertiesEventHandler(M);
+      bh.OnChangeDrawingProperties += new PsiThermEvents.OnChangeDrawingPropertiesEventHandler(OnClicked);
+      bh.OnChangeCalculateProperties += new PsiThermEvents.OnChangeCalculatePropertiesEventHandler(OnCommand);
       ToolboxItemData toolboxItem = new ToolboxItemData(bh, title, icon);
       CyApplication.MDIParent.AddToolboxItem(toolboxItem);
 

@@ -637,7 +637,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				ProjectStartCategorie start = new ProjectStartCategorie(ResourceHelper.GetString(A.TF.L(6482)),scale,true);
 				// The scale handler must be attached before NewDocument, which raises the start
 				// event.
-				start.projectStartCategorieEventHandler+=new ProjectStartCategorieEventHandler(this.ProjectStartCategorieScale);
+				start.projectStartCategorieEventHandler+=new ProjectStartCategorieEventHandler(this.StartPsiTherm);
 
 				CyCore.Application.DocManager.NewDocument(true,start);
 				// NewDocument makes the new view active, so the active view is read only after it.

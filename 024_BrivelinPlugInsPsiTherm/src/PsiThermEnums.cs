@@ -81,3 +81,20 @@ namespace Brivelin.PlugIns.PsiTherm
     freeDefination = 2,
   }
 }
+
+namespace Brivelin.PlugIns.PsiTherm
+{
+  /// <summary>The sub-types the boundary default styles are registered under: the boundary tools' drawing modes.</summary>
+  public enum BoundaryKind
+  {
+    BOUNDARY_INSIDE = DRAWING_MODE.DEFAULTMODE,
+    BOUNDARY_OUTSIDE = DRAWING_MODE.DEFAULTMODE_EXTERN,
+    BOUNDARY_FREE = DRAWING_MODE.DEFAULTMODE_FREE,
+  }
+
+  /// <summary>The sub-type the plug-in's default properties are registered and looked up under.</summary>
+  internal static class ePropertiesModification
+  {
+    internal const int Show = 0;
+  }
+}

@@ -27,6 +27,10 @@ namespace Brivelin.CyCore.Graphics2D
 		NoFilling = None,
 		JisauberfuellteFlaechen = Poly,
 		// names of another version 024 uses
-		LINES_ONLY = None
+		LINES_ONLY = None,
+		// names of another version 024's plug-in class uses
+		INSIDE_FILLED = Poly,
+		SHAPE_ONLY = None,
+		AECFill = Poly
 	}
 }

@@ -1,0 +1,109 @@
+using System;
+using System.Reflection;
+
+using Brivelin.CyCore.PlugIn;
+using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
+using Brivelin.PlugIns.PsiTherm.Forms;
+
+namespace Brivelin.PlugIns.PsiTherm
+{
+    /// <summary>
+    /// The plug-in's state under the names its other parts read. The licence, handler and panel parts
+    /// (PsiTherm.3 to .6, PsiThermV3M) and Initialize (PsiTherm.2) name the fields PsiTherm.cs
+    /// declares under other names; each name here is that field. What no file declares is declared
+    /// here: the licence data, the tool picture indexes (their pictures are not in the sources, so
+    /// each shows the plug-in picture, index 0) and the registry id of the module file type.
+    /// </summary>
+    public partial class PsiTherm
+    {
+        /// <summary>The main control (calculation and drawing options panel).</summary>
+        private static PsiThermMainCrtl bh { get { return mainControl; } set { mainControl = value; } }
+        private static Boundary4108Table bi { get { return boundary4108Table; } set { boundary4108Table = value; } }
+        private static ulong bj { get { return maxCount; } }
+        /// <summary>The start data of the detail the next new drawing gets.</summary>
+        private static TE bp { get { return currentTe; } set { currentTe = value; } }
+        /// <summary>The licence data string was read once this session.</summary>
+        private static bool br { get { return isLoaded; } set { isLoaded = value; } }
+        private CategoryToolsData v { get { return categoryToolsData; } }
+        private string r { get { return typCode; } }
+        private string n { get { return version; } }
+        private string u { get { return date; } }
+        internal static Guid VIEMAN_PSIDETAIL_GUID { get { return ELDERO_PSIDETAIL_GUID; } }
+
+        /// <summary>The edition and the module level as Initialize reads and sets them (ag, ah).</summary>
+        private long m_nProfessionalization { get { return ag; } set { ag = (int)value; } }
+        private long m_nProfessionalizationLevel { get { return ah; } set { ah = (int)value; } }
+
+        /// <summary>Trial days given to the licence check (the licence stand-ins refuse).</summary>
+        private const int MB = 0;
+
+        /// <summary>The host's plug-in data string.</summary>
+        internal static string ai;
+        /// <summary>The licence seller (or the data key of the plug-in data string).</summary>
+        private static string aj;
+        /// <summary>Results are exported next to a saved drawing.</summary>
+        private static bool ak;
+        /// <summary>The plug-in tools were added to the toolbar for the active detail view.</summary>
+        private static bool bk;
+        /// <summary>The plug-in data string names the ISO edition.</summary>
+        private bool m_bIsISO;
+        /// <summary>Registry id of the module file type (IOManager).</summary>
+        private int m_iOIdModuleSymbol;
+
+        /// <summary>The module kinds, one bit each (AllModes).</summary>
+        internal const ulong PsiThermModulList = 1;
+        internal const ulong PsiThermModulStartDualWlg = 2;
+        internal const ulong PsiThermSRVSchnellwsSnitfullung = 4;
+        internal const ulong PsiThermDIV32157 = 8;
+        internal const ulong PsiThermPsiPhysikalisch = 16;
+
+        private static int imgIndexProjectionTB;
+        private static int imgIndexBuildNewDetail;
+        private static int imgIndexBuildNewDetailedModel;
+        private static int imgIndexBuildNewDetailedModelMirrored;
+        private static int imgIndexBuildNewDetailedModelModel;
+        private static int imgIndexDrawSectionToolbar;
+        private static int imgIndexDrawSectionToolbarPoly;
+        private static int imgIndexDrawSectionCrossToolbar;
+        private static int imgIndexDraw2DRect;
+        private static int imgIndexDraw2DPoly;
+        private static int imgIndexDrawHeatSourceToolbar;
+        private static int imgIndexDrawHeatSourceToolbarRect;
+        private static int imgIndexDrawBoundaryToolbar;
+        private static int imgIndexDrawBoundaryExternalToolbar;
+        private static int imgIndexDrawBoundaryFreeToolbar;
+        private static int imgIndexDrawPolylineInsideToolbar;
+        private static int imgIndexDrawSplineInsideToolbar;
+        private static int imgIndexDrawUValueSectionToolbar;
+        private static int imgIndexDrawUValueSectionToolbarRect;
+        private static int imgIndexGetTemperature;
+        private static int imgIndexTemperatureTB;
+        private static int imgIndexPrintTemplateSelect;
+        private static int imgIndexColorbarTB;
+        private static int imgIndexMaterialLegend;
+        private static int imgIndexBoundaryLegend;
+        private static int imgIndexMeshTemperaturePlot;
+        private static int imgIndexTemperaturePlot;
+        private static int imgIndexHeatflowColorbar;
+        private static int imgIndexRenderTool;
+        private static int imgIndexRenderWordIconTool;
+
+        private string h
+        {
+            get
+            {
+                AssemblyCompanyAttribute attr = Attribute.GetCustomAttribute(GetType().Assembly, typeof(AssemblyCompanyAttribute)) as AssemblyCompanyAttribute;
+                return attr == null ? string.Empty : attr.Company;
+            }
+        }
+
+        private string k
+        {
+            get
+            {
+                AssemblyDescriptionAttribute attr = Attribute.GetCustomAttribute(GetType().Assembly, typeof(AssemblyDescriptionAttribute)) as AssemblyDescriptionAttribute;
+                return attr == null ? string.Empty : attr.Description;
+            }
+        }
+    }
+}

@@ -1,0 +1,78 @@
+using System;
+using System.IO;
+
+using Brivelin.CyCore;
+using Brivelin.PrilaZo;
+
+namespace Brivelin.PlugIns.PsiTherm
+{
+    /// <summary>
+    /// The members Initialize (PsiTherm.2) names that no other part holds: its start step, the check
+    /// of the boundary table's path, and the tool and menu handlers, each passed on to the part that
+    /// does the job (the detail from the active drawing, a new detail view, the section library, the
+    /// U-value section tool, the detail's drawing options panel for the render tools).
+    /// </summary>
+    public partial class PsiTherm
+    {
+        /// <summary>Sets the host's toolbars for the plug-in's drawings.</summary>
+        private void Init()
+        {
+            M();
+        }
+
+        /// <summary>Logs the path of the boundary table Boundary4108Table.LoadFromXML opens.</summary>
+        private void CheckDirectoriesAndPath()
+        {
+            string dir = Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath);
+            string culture = System.Windows.Forms.Application.CurrentCulture.Name;
+            if (culture != "de-DE")
+                dir = Path.Combine(dir, culture);
+            string fileName = Path.Combine(dir, "PsiTherm.Boundaries.xml");
+            Logging.Log(this, fileName, File.Exists(fileName) ? LoggingType.Information : LoggingType.Warning);
+        }
+
+        private void plugInMenuEntry_Click(IView activeView)
+        {
+            CopyViewAsPsiDetail(activeView);
+        }
+
+        private void plugInMenuEntry_Click(IView activeView, Guid parentToolID)
+        {
+            CopyViewAsPsiDetail(activeView);
+        }
+
+        private void plugInMenuEntryMirrored_Click(IView activeView)
+        {
+            CreatePsiThermView(activeView, 20);
+        }
+
+        private void plugInMenuEntryMirrored_Click(IView activeView, Guid parentToolID)
+        {
+            CreatePsiThermView(activeView, 20);
+        }
+
+        private void plugInMenuEntrySectionLibrary_Click(IView activeView, Guid parentToolID)
+        {
+            L(activeView);
+        }
+
+        private static void toolDrawUValueSectionRect2D_Click(IView activeView, Guid parentToolID)
+        {
+            try
+            {
+                if (activeView != null && activeView.IsGraphicView && activeView.Document != null)
+                {
+                    Tool newTool = new A.ToolUValueSection(activeView.Document, activeView.ActiveFoil, ResourceHelper.GetString(C3D.CS.CH(2886)));
+                    activeView.Document.ToolStack.Push(newTool, true);
+                }
+            }
+            catch (Exception e) { Logging.Log(null, e.StackTrace, LoggingType.Error); }
+        }
+
+        private static void RenderFEMMesh(IView activeView, Guid parentToolID) { T(); }
+        private static void RenderTemperatureMap(IView activeView, Guid parentToolID) { T(); }
+        private static void RenderHeat(IView activeView, Guid parentToolID) { T(); }
+        private static void renderHorizAverageValue(IView activeView, Guid parentToolID) { T(); }
+        private static void SaveRenderValues(IView activeView, Guid parentToolID) { T(); }
+    }
+}
