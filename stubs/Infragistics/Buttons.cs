@@ -30,10 +30,15 @@ namespace Infragistics.Win.Misc
         public bool WrapText { get; set; }
     }
 
-    /// <summary>A label.</summary>
-    public class UltraLabel : Label
+    /// <summary>The base of the label: a label with an appearance.</summary>
+    public class ControlBase : Label
     {
         public Appearance Appearance { get; set; } = new Appearance();
+    }
+
+    /// <summary>A label.</summary>
+    public class UltraLabel : ControlBase
+    {
         /// <summary>Kept as given; the stand-in draws the label's own border.</summary>
         public UIElementBorderStyle BorderStyleInner { get; set; }
         public bool WrapText { get; set; }

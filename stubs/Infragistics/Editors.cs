@@ -1,4 +1,4 @@
-// Stand-in for Infragistics.Win.UltraWinEditors (check box, text box, option set, font name box, combo, time zone and track bar
+// Stand-in for Infragistics.Win.UltraWinEditors (check box, radio button, text box, option set, font name box, combo, time zone and track bar
 // editors) and the value list items they show: real Windows Forms controls, only the members the callers use.
 using System;
 using System.Collections.Generic;
@@ -169,6 +169,7 @@ namespace Infragistics.Win.UltraWinEditors
         private readonly UltraOptionSet owner;
         internal ValueListItemsCollection(UltraOptionSet owner) { this.owner = owner; }
         public new int Add(ValueListItem item) { base.Add(item); owner?.Rebuild(); return Count - 1; }
+        public ValueListItem Add(object dataValue) { return Add(dataValue, Convert.ToString(dataValue)); }
         public ValueListItem Add(object dataValue, string displayText) { var i = new ValueListItem(dataValue, displayText); Add(i); return i; }
         public new void AddRange(IEnumerable<ValueListItem> items) { base.AddRange(items); owner?.Rebuild(); }
         public new bool Remove(ValueListItem item) { bool r = base.Remove(item); owner?.Rebuild(); return r; }
@@ -265,7 +266,9 @@ namespace Infragistics.Win.UltraWinEditors
         public void EndInit() { }
         public new ComboEditorItems Items { get; }
         public event EventHandler SelectionChanged;
-        protected override void OnSelectedIndexChanged(EventArgs e) { base.OnSelectedIndexChanged(e); SelectionChanged?.Invoke(this, e); }
+        /// <summary>Raised with SelectionChanged: the value is the selected item's.</summary>
+        public event EventHandler ValueChanged;
+        protected override void OnSelectedIndexChanged(EventArgs e) { base.OnSelectedIndexChanged(e); SelectionChanged?.Invoke(this, e); ValueChanged?.Invoke(this, e); }
         public ImageList ImageList { get; set; }
         public Color ImageTransparentColor { get; set; }
         public new DropDownStyle DropDownStyle
@@ -315,6 +318,31 @@ namespace Infragistics.Win.UltraWinEditors
         public int MinValue { get { return Minimum; } set { Minimum = value; } }
         public int MaxValue { get { return Maximum; } set { Maximum = value; } }
         public object ValueObject { get { return Value; } set { Value = Convert.ToInt32(value); } }
+    }
+
+    /// <summary>A radio button; with a group manager it clears the other buttons of its group, wherever they stand.</summary>
+    public class UltraRadioButton : RadioButton
+    {
+        private UltraRadioButtonGroupManager groupManager;
+        public UltraRadioButtonGroupManager GroupManager
+        {
+            get { return groupManager; }
+            set { groupManager?.Buttons.Remove(this); groupManager = value; groupManager?.Buttons.Add(this); AutoCheck = value == null; }
+        }
+        protected override void OnClick(EventArgs e) { if (groupManager != null) Checked = true; base.OnClick(e); }
+        protected override void OnCheckedChanged(EventArgs e)
+        {
+            if (Checked && groupManager != null) foreach (UltraRadioButton b in groupManager.Buttons) if (b != this) b.Checked = false;
+            base.OnCheckedChanged(e);
+        }
+    }
+
+    /// <summary>The group of radio buttons of which one is checked.</summary>
+    public class UltraRadioButtonGroupManager : System.ComponentModel.Component
+    {
+        public UltraRadioButtonGroupManager() { }
+        public UltraRadioButtonGroupManager(System.ComponentModel.IContainer container) { container.Add(this); }
+        internal List<UltraRadioButton> Buttons { get; } = new List<UltraRadioButton>();
     }
 }
 

@@ -10,7 +10,7 @@ using System.Windows.Forms;
 
 namespace Infragistics.Win
 {
-    public enum TextTrimming { Default, None, Character, Word, EllipsisCharacter, EllipsisWord, EllipsisPath }
+    public enum TextTrimming { Default, None, Character, Word, EllipsisCharacter, EllipsisWord, EllipsisPath, EllipsisCharacterWithLineLimit }
 
     public partial class Appearance
     {

@@ -5,7 +5,7 @@ using System.Windows.Forms;
 namespace Infragistics.Win.Misc
 {
     public enum GroupBoxHeaderPosition { Default, TopOnBorder, TopInsideBorder, TopOutsideBorder, TopLeft, BottomOnBorder }
-    public enum GroupBoxViewStyle { Default, Office2003, Office2007, Office2010, XP, VisualStudio2005, XPExplorerBar }
+    public enum GroupBoxViewStyle { Default, Office2003, Office2007, Office2010, XP, VisualStudio2005, XPExplorerBar, Office2000 }
     public enum GroupBoxCaptionAlignment { Default, Near, Center, Far }
 
     /// <summary>A group box with a header text; header position and view style are kept, the plain frame is drawn.</summary>

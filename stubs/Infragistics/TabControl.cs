@@ -9,14 +9,14 @@ namespace Infragistics.Win.UltraWinTabs
     public enum TabCloseButtonLocation { None, HeaderArea, Tab }
     public enum TabCloseButtonAlignment { Left, Right }
     public enum TabLayoutStyle { SingleRowAutoSize, SingleRowFixed, SingleRowSizeToFit, MultiRowAutoSize, ScrollingWithAllTabsWithinBounds }
-    public enum ScrollArrowStyle { Default, Standard, VisualStudio }
-    [System.Flags] public enum ScrollButtonTypes { None = 0, NextItem = 1, PreviousItem = 2, NextPage = 4, PreviousPage = 8 }
+    public enum ScrollArrowStyle { Default, Standard, VisualStudio, Button }
+    [System.Flags] public enum ScrollButtonTypes { None = 0, NextItem = 1, PreviousItem = 2, NextPage = 4, PreviousPage = 8, ScrollLeftButton = PreviousItem, ScrollRightButton = NextItem, First = 16, Last = 32 }
 }
 
 namespace Infragistics.Win.UltraWinTabControl
 {
     public enum ViewStyle { Default, Standard, Office2003, Office2007, VisualStudio2005, VisualStudio2008, VisualStudio2012 }
-    public enum UltraTabControlStyle { Default, Flat, PropertyPage, VisualStudio2005, Wizard, Office2007Ribbon, VisualStudio }
+    public enum UltraTabControlStyle { Default, Flat, PropertyPage, VisualStudio2005, Wizard, Office2007Ribbon, VisualStudio, JustIcons }
 
     public class Margins
     {

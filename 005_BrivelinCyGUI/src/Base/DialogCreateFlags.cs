@@ -38,6 +38,8 @@ namespace Brivelin.CyGUI.Base
         ShowFlyCat = 0x1000000,
         // names of another version 002 uses
         OK = OkCancel,
-        Cancel = OkCancel
+        Cancel = OkCancel,
+        // name of another version 024 uses
+        Default = None
     };
 }

@@ -38,6 +38,9 @@ namespace Brivelin.CyGUI.Controls
         Metrisch = Length,
         Width = Length,
         HeatTransmittanceCoefficient,
-        ReadOnly
+        ReadOnly,
+        Factor = Common,
+        MentionedToMinValue = Common,
+        Scaled = Length
 	}
 }

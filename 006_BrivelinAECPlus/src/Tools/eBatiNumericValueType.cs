@@ -22,5 +22,6 @@ public enum eBatiNumericValueType
     Value = Nothing,
     // names of another version 024 uses
     Temperature,
-    Tag
+    Tag,
+    Factor = Nothing
 }

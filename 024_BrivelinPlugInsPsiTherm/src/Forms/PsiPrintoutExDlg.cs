@@ -125,9 +125,9 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             this.ultraLabel2 = new Infragistics.Win.Misc.UltraLabel();
             this.ultraLabel3 = new Infragistics.Win.Misc.UltraLabel();
             this.ultraLabel4 = new Infragistics.Win.Misc.UltraLabel();
-            this.numPixelHeight1 = new Brivelin.AECPlus.Tools.RennotraNumericBox();
-            this.numPixelWidth1 = new Brivelin.AECPlus.Tools.RennotraNumericBox();
-            this.numBorderTop = new Brivelin.AECPlus.Tools.RennotraNumericBox();
+            this.numPixelHeight1 = new Brivelin.AECPlus.Tools.BatiNumericBox();
+            this.numPixelWidth1 = new Brivelin.AECPlus.Tools.BatiNumericBox();
+            this.numBorderTop = new Brivelin.AECPlus.Tools.BatiNumericBox();
             this.chkPrintScaleDependend = new Infragistics.Win.UltraWinEditors.UltraCheckEditor();
             this.ultraGroupBox1 = new Infragistics.Win.Misc.UltraGroupBox();
             this.btnEditOptions = new Infragistics.Win.Misc.UltraButton();
@@ -199,7 +199,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             // numPixelHeight1
             // 
             this.numPixelHeight1.BackColor = System.Drawing.Color.Transparent;
-            this.numPixelHeight1.RennotraValueType = Brivelin.AECPlus.Tools.eRennotraNumericValueType.Double;
+            this.numPixelHeight1.BatiValueType = Brivelin.AECPlus.Tools.eBatiNumericValueType.Common;
             this.numPixelHeight1.LabelWidth = 40;
             resources.ApplyResources(this.numPixelHeight1, "numPixelHeight1");
             this.numPixelHeight1.MaxValue = 9999D;
@@ -210,7 +210,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             // numPixelWidth1
             // 
             this.numPixelWidth1.BackColor = System.Drawing.Color.Transparent;
-            this.numPixelWidth1.RennotraValueType = Brivelin.AECPlus.Tools.eRennotraNumericValueType.Double;
+            this.numPixelWidth1.BatiValueType = Brivelin.AECPlus.Tools.eBatiNumericValueType.Common;
             this.numPixelWidth1.LabelWidth = 40;
             resources.ApplyResources(this.numPixelWidth1, "numPixelWidth1");
             this.numPixelWidth1.MaxValue = 9999D;
@@ -221,7 +221,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             // numBorderTop
             // 
             this.numBorderTop.BackColor = System.Drawing.Color.Transparent;
-            this.numBorderTop.RennotraValueType = Brivelin.AECPlus.Tools.eRennotraNumericValueType.Integer;
+            this.numBorderTop.BatiValueType = Brivelin.AECPlus.Tools.eBatiNumericValueType.Common;
             this.numBorderTop.LabelWidth = 40;
             resources.ApplyResources(this.numBorderTop, "numBorderTop");
             this.numBorderTop.MaxValue = 9999D;
@@ -285,13 +285,13 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
         }
 
-        private Brivelin.AECPlus.Tools.RennotraNumericBox numBorderTop;
+        private Brivelin.AECPlus.Tools.BatiNumericBox numBorderTop;
         private Infragistics.Win.UltraWinEditors.UltraCheckEditor chkPrintScaleDependend;
         private Infragistics.Win.Misc.UltraGroupBox ultraGroupBox1;
         private Infragistics.Win.Misc.UltraGroupBox ultraGroupBox2;
         private Infragistics.Win.Misc.UltraLabel ultraLabel1;
-        private Brivelin.AECPlus.Tools.RennotraNumericBox numPixelHeight1;
-        private Brivelin.AECPlus.Tools.RennotraNumericBox numPixelWidth1;
+        private Brivelin.AECPlus.Tools.BatiNumericBox numPixelHeight1;
+        private Brivelin.AECPlus.Tools.BatiNumericBox numPixelWidth1;
         private Infragistics.Win.Misc.UltraLabel ultraLabel2;
         private Infragistics.Win.Misc.UltraLabel ultraLabel3;
         private Infragistics.Win.Misc.UltraLabel ultraLabel4;
