@@ -4,6 +4,11 @@ namespace Brivelin.PlugIns.PsiTherm
   public enum ePsiThermDrawElementModus
   {
     FEM_Mesh = 0,
+    // names of another version the L2D pages use: 1 the detail box with the super elements drawn
+    // schematically, 3 the model with its fill elements
+    OnePictureForAllSuperElements = 1,
+    L2DMatrixCalculation = 1,
+    RoomAreaAndAllSupplements = 3,
   }
 
   /// <summary>

@@ -28,6 +28,7 @@ namespace Infragistics.Win.Misc
         public bool AcceptsFocus { get { return GetStyle(ControlStyles.Selectable); } set { SetStyle(ControlStyles.Selectable, value); } }
         public bool ShowFocusRect { get; set; }
         public bool WrapText { get; set; }
+        public bool UseAppStyling { get; set; }
     }
 
     /// <summary>A label.</summary>

@@ -254,7 +254,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 
             if (curDetailProperties != null)
             {
-                curDetailProperties.SetDrawingElementsModus(DrawingElementsModus.OnePictureForAllSuperElements);
+                curDetailProperties.SetDrawingElementsModus((int)ePsiThermDrawElementModus.OnePictureForAllSuperElements);
             }
 
             PsiDetailView psiView = PsiDetailView.FromControl(this);

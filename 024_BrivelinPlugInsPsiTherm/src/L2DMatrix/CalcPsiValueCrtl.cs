@@ -24,6 +24,9 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
         private SplitContainer splitContainer1;
         private UltraGroupBox ultraGroupBox1;
         private L2DView cV;
+
+        /// <summary>The detail view the psi value tables highlight their rooms and sections in.</summary>
+        internal L2DView BoundaryView { get { return cV; } }
         private UltraTabControl ultraTabControl1;
         private UltraTabSharedControlsPage ultraTabSharedControlsPage1;
         private UltraTabPageControl ultraTabPageControl1;
@@ -61,7 +64,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 
             if (psiProperties != null)
             {
-                psiProperties.SetDrawingElementsModus(PsiDetailProperties.DrawingElementModus.L2DMatrixCalculation);
+                psiProperties.SetDrawingElementsModus((int)ePsiThermDrawElementModus.L2DMatrixCalculation);
             }
         }
 
@@ -106,10 +109,10 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 
                 // The panel gets its data from the enclosing L2DMatrixDialog; outside such a
                 // dialog the call does nothing.
-                L2DMatrixDialog dlg = FindDialog.FindParentOf<L2DMatrixDialog>(this);
+                PsiDetailView dlg = PsiDetailView.FromControl(this);
                 if (dlg == null)
                     return;
-                L2DRoomMatrix matrix = dlg.Matrix.PsiProps.RoomMatrix;
+                L2DRoomMatrix matrix = dlg.PsiDetailElement.PsiProps.RoomMatrix;
                 // The flag is set only after the dialog lookup, so the early returns above never
                 // leave it stuck at true.
                 this._updateData = true;

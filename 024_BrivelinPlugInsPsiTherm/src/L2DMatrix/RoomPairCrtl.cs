@@ -10,6 +10,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
     using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
     using Brivelin.PlugIns.PsiTherm.Views.Drawing.Legend;
     using A;
+    using ResourceHelper = Brivelin.PlugIns.PsiTherm.ResourceHelper;
     using Brivelin.PrilaZo;
     using Infragistics.Win.Misc;
     using Infragistics.Win.UltraWinEditors;

@@ -341,8 +341,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 
 			if (psiProps != null)
 			{
-				psiProps.SetDrawingElementsModus(DrawingElements.
-					RoomAreaAndAllSupplements);
+				psiProps.SetDrawingElementsModus((int)ePsiThermDrawElementModus.RoomAreaAndAllSupplements);
 			}
 		}
 
@@ -465,7 +464,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 					while (it.MoveNext())
 					{
 						BoundaryElement bound = it.Current as BoundaryElement;
-						psiUI.BoundaryView.UnhiliteBoundaryAreaElement(bound);
+						psiUI.BoundaryView.View2DRemoved(bound);
 					}
 				}
 
@@ -474,8 +473,8 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 					while (it.MoveNext())
 					{
 						UValueSectionElement sect = it.Current as UValueSectionElement;
-						psiUI.BoundaryView.UnselectBaseObject(sect);
-						psiUI.BoundaryView.UnhiliteBoundaryAreaElement(sect);
+						psiUI.BoundaryView.Deselected(sect);
+						psiUI.BoundaryView.View2DRemoved(sect);
 					}
 				}
 
@@ -498,7 +497,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 								{
 									bound.DrawOnlyRoomNumber = false;
 									bound.TempColor = Color.Red;
-									psiUI.BoundaryView.HiliteBoundaryAreaElement(bound);
+									psiUI.BoundaryView.View2DInserted(bound);
 									dispList.Add(bound);
 								}
 							}
@@ -518,7 +517,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 							{
 								bound.DrawOnlyRoomNumber = false;
 								bound.TempColor = Color.Gray;
-								psiUI.BoundaryView.HiliteBoundaryAreaElement(bound);
+								psiUI.BoundaryView.View2DInserted(bound);
 								int idx = dispList.Add(bound);
 							}
 						}
@@ -533,7 +532,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 						if (dispList.Contains(bound) == false)
 						{
 							bound.DrawOnlyRoomNumber = true;
-							psiUI.BoundaryView.HiliteBoundaryAreaElement(bound);
+							psiUI.BoundaryView.View2DInserted(bound);
 						}
 						// DrawOnlyRoomNumber is reset right after the highlight call, so the flag
 						// only affects that call.
@@ -564,7 +563,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 							sect.TempColor = Color.Red;
 						else
 							sect.TempColor = Color.Empty;
-						psiUI.BoundaryView.HiliteBoundaryAreaElement(sect);
+						psiUI.BoundaryView.View2DInserted(sect);
 					}
 				}
 
@@ -1042,7 +1041,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 					DataGridViewRow aRow = tableL2D.Rows[e.RowIndex];
 					if (aRow.Cells[e.ColumnIndex].Value != null)
 					{
-						double d = TextCalculator.Calculate(aRow.Cells[e.ColumnIndex].Value as string,  ref res);
+						double d = TextCalculator.Calculate(aRow.Cells[e.ColumnIndex].Value as string,  out res);
 
 						if (res != TextCalculatorResult.Ok)
 						{
@@ -1176,7 +1175,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 					{
 						// A non-string value becomes null through "as string", and what the
 						// calculator does with it decides the result code.
-						double d = TextCalculator.Calculate((aRow.Cells[e.ColumnIndex].Value as string), ref res);
+						double d = TextCalculator.Calculate((aRow.Cells[e.ColumnIndex].Value as string), out res);
 
 						if (res != TextCalculatorResult.Ok)
 						{

@@ -284,7 +284,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			// draw superelements for checking of boundaries
 			PsiDetailView dv = PsiDetailView.FromControl(this);
 			if (dv != null) {                                                                 
-				PsiColorProperties ceP = new PsiColorProperties(typeof(PsiColorElement), LayerNr.EinlagigeBauteileL2D);
+				PsiColorProperties ceP = new PsiColorProperties(typeof(PsiColorElement), (int)DRAWING_MODE.DEFAULTMODE);
 				m_CE = new PsiColorElement(dv.PsiDetailElement.Document, ceP);
 				// View-specific, so the highlight element belongs to this view only.
 				m_CE.IsViewSpecific = true;

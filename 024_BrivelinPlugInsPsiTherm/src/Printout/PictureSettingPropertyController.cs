@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using Brivelin.PlugIns.PsiTherm.Elements;
 using Brivelin.PlugIns.PsiTherm.Forms;
+using Brivelin.PlugIns.PsiTherm.Forms.FuExport;
 using Brivelin.CyCore;
 using System.Drawing;
 
@@ -22,7 +23,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
         public PictureSettingPropertyController(PsiDetailProperties psiDetailProps)
         {
             m_detailProps = psiDetailProps;
-            m_psiDetail = PsiTherm.DetailSchneider();
+            m_psiDetail = PsiTherm.aoh();
 
             if (m_detailProps != null)
             {
@@ -50,14 +51,14 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
             int visibleIndex = 0;
             // Index 0 assumes at least one setting; an empty list would throw here.
             PictureSettingProperties visibleProps = m_dialogProperties[visibleIndex];
-            Bitmap visibleBitmap = PsiThermContext.BitmapCalculator.CreateBitmapFromProperties(visibleProps,
+            Bitmap visibleBitmap = PsiExportController.L(visibleProps,
                 m_psiDetail.ParentView);
             // The preset is applied to a clone, so the preview never alters the settings the user
             // is editing.
             PictureSettingProperties worksProps = visibleProps.Clone() as PictureSettingProperties;
             worksProps.ApplyWorksSettingsV71();
 
-            Bitmap worksBitmap = PsiThermContext.BitmapCalculator.CreateBitmapFromProperties(worksProps,
+            Bitmap worksBitmap = PsiExportController.L(worksProps,
                 m_psiDetail.ParentView);
 
             PictureSettingPropertyDlg dlg = new PictureSettingPropertyDlg(m_dialogProperties, visibleIndex);
@@ -91,7 +92,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
             // Saving as standard commits the current dialog values first, so they are kept even if
             // the dialog is later cancelled.
             this.CopyDialogProperties();
-            PsiTherm.StandardDetailChanged(sender, null);
+            PsiTherm.L(sender, null);
         }
 
         void dlg_OnWorksPictureNeeded(object sender, PictureSettingPropertyEventArgs e)
@@ -109,7 +110,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                             PictureSettingProperties worksProps = e.Properties.Clone() as PictureSettingProperties;
                             worksProps.ApplyWorksSettingsV71();
 
-                            Bitmap worksBitmap = PsiThermContext.BitmapCalculator.CreateBitmapFromProperties(worksProps,
+                            Bitmap worksBitmap = PsiExportController.L(worksProps,
                                 m_psiDetail.ParentView);
 
                             e.TheBitmap = worksBitmap;
@@ -139,7 +140,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                 return;
             }
 
-            Bitmap visibleBitmap = PsiThermContext.BitmapCalculator.CreateBitmapFromProperties(e.Properties,
+            Bitmap visibleBitmap = PsiExportController.L(e.Properties,
                 m_psiDetail.ParentView);
 
             // When no bitmap could be created, TheBitmap keeps its previous value instead of being

@@ -283,16 +283,16 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                 PsiDetailProperties props = orgelement.PsiProps.Clone() as PsiDetailProperties;
                 PsiPrintBoxElement box = PsiPrintBoxElement.Find(orgelement.Foil);
 
-                Brivelin.CyMath.Geo3D.BBox3 bbox = PsiPrintBoxElement.GetBBoxForCalc(orgViewMan, orgelement, props, box);
+                Brivelin.CyMath.Geo3D.BBox3 bbox = Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController.L(orgViewMan, orgelement, props, box);
 
                 int topLeftX;
                 int topLeftY;
 
-                Brivelin.PlugIns.PsiTherm.Utils.DBitmapCtrl dBmp;
-                PsiPrintBoxElement.CreateTempViewAndBitmap(orgViewMap, orgViewMan, orgelement, box, bbox,
+                Brivelin.PlugIns.PsiTherm.Utils.RenderSqueezer dBmp;
+                Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController.L(orgViewMap, orgViewMan, orgelement, box, bbox,
                     out topLeftX, out topLeftY, out dBmp);
 
-                Brivelin.CyCore.Visibility viz = dBmp.VMan.ViewVisibilities;
+                Brivelin.CyCore.Visibility viz = dBmp.ViewMan.ViewVisibilities;
                 // The visibility starts from the source view's exclusions, then forces fill
                 // elements, boundaries, cross sections and heat sources on and all result overlays
                 // (colors, U-value sections, labels, isotherms, net, print box) off. The picture
@@ -328,20 +328,20 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                         // The boundary is drawn with only its room number and then reset right
                         // after insertion, so the source view keeps its full boundary drawing.
                         bound.DrawOnlyRoomNumber = true;
-                        dBmp.VMan.InsertRepresentation(baseObj);
+                        dBmp.ViewMan.InsertRepresentation(baseObj);
                         bound.DrawOnlyRoomNumber = false;
                     }
                     else
                     {
-                        dBmp.VMan.InsertRepresentation(baseObj);
+                        dBmp.ViewMan.InsertRepresentation(baseObj);
                     }
                 }
 
-                ret = dBmp.GetBitmap() as System.Drawing.Bitmap;
+                ret = dBmp.RenderImage() as System.Drawing.Bitmap;
                 // GetBitmap can return something that is not a Bitmap; the resource picture takes
                 // its place.
                 if (ret == null)
-                    ret = new System.Drawing.Bitmap(typeof(Brivelin.PlugIns.PsiTherm.Printout.PsiTherm), Brivelin.PlugIns.PsiTherm.LangRes.TF.L(Brivelin.PlugIns.PsiTherm.LangRes.eLangRes.IllegalShapeWasDrawn));
+                    ret = new System.Drawing.Bitmap(typeof(Brivelin.PlugIns.PsiTherm.PsiTherm), Brivelin.PlugIns.PsiTherm.LangRes.TF.L(Brivelin.PlugIns.PsiTherm.LangRes.eLangRes.IllegalShapeWasDrawn));
 
                 // Restores the drawing settings changed above from the clone taken before the
                 // changes.
@@ -352,7 +352,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
             catch (Exception ex)
             {
                 Brivelin.PrilaZo.Logging.Log(null, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
-                return new System.Drawing.Bitmap(typeof(Brivelin.PlugIns.PsiTherm.Printout.PsiTherm), Brivelin.PlugIns.PsiTherm.LangRes.TF.L(Brivelin.PlugIns.PsiTherm.LangRes.eLangRes.IllegalShapeWasDrawn));
+                return new System.Drawing.Bitmap(typeof(Brivelin.PlugIns.PsiTherm.PsiTherm), Brivelin.PlugIns.PsiTherm.LangRes.TF.L(Brivelin.PlugIns.PsiTherm.LangRes.eLangRes.IllegalShapeWasDrawn));
             }
         }
 
@@ -373,16 +373,16 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                 PsiDetailProperties props = orgelement.PsiProps.Clone() as PsiDetailProperties;
                 PsiPrintBoxElement box = PsiPrintBoxElement.Find(orgelement.Foil);
 
-                Brivelin.CyMath.Geo3D.BBox3 bbox = PsiPrintBoxElement.GetBBoxForCalc(orgViewMan, orgelement, props, box);
+                Brivelin.CyMath.Geo3D.BBox3 bbox = Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController.L(orgViewMan, orgelement, props, box);
 
                 int topLeftX;
                 int topLeftY;
 
-                Brivelin.PlugIns.PsiTherm.Utils.DBitmapCtrl dBmp;
-                PsiPrintBoxElement.CreateTempViewAndBitmap(orgViewMap, orgViewMan, orgelement, box, bbox,
+                Brivelin.PlugIns.PsiTherm.Utils.RenderSqueezer dBmp;
+                Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController.L(orgViewMap, orgViewMan, orgelement, box, bbox,
                     out topLeftX, out topLeftY, out dBmp);
 
-                Brivelin.CyCore.Visibility viz = dBmp.VMan.ViewVisibilities;
+                Brivelin.CyCore.Visibility viz = dBmp.ViewMan.ViewVisibilities;
                 // Only boundary elements are visible here, unlike the room-definition picture.
                 viz.SetNoTypesVisible();
                 viz.SetBaseObjectTypeVisible(typeof(Elements.Boundarys.BoundaryElement));
@@ -400,18 +400,18 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                     {
                         if (bound.BoundProps.RoomNumber == room.RoomID)
                         {
-                            dBmp.VMan.InsertRepresentation(baseObj);
+                            dBmp.ViewMan.InsertRepresentation(baseObj);
                         }
                         else
                         {
                             bound.DrawOnlyRoomNumber = true;
-                            dBmp.VMan.InsertRepresentation(baseObj);
+                            dBmp.ViewMan.InsertRepresentation(baseObj);
                             bound.DrawOnlyRoomNumber = false;
                         }
                     }
                     else
                     {
-                        dBmp.VMan.InsertRepresentation(baseObj);
+                        dBmp.ViewMan.InsertRepresentation(baseObj);
                     }
 
                     // The color element below needs a document; the first object in the foil that
@@ -434,14 +434,14 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                     psiColorElement.OwnDrawFillTransparentFactor = 0.5;
                     // The element is removed from the temporary view before it is inserted, so it
                     // is not represented twice.
-                    dBmp.VMan.RemoveBaseObject(psiColorElement, false);
-                    psiColorElement.Insert2DRep(dBmp.VMan);
-                    dBmp.VMan.InsertRepresentation(psiColorElement);
+                    dBmp.ViewMan.RemoveBaseObject(psiColorElement, false);
+                    psiColorElement.Insert2DRep(dBmp.ViewMan);
+                    dBmp.ViewMan.InsertRepresentation(psiColorElement);
                 }
 
-                ret = dBmp.GetBitmap() as System.Drawing.Bitmap;
+                ret = dBmp.RenderImage() as System.Drawing.Bitmap;
                 if (ret == null)
-                    ret = new System.Drawing.Bitmap(typeof(Brivelin.PlugIns.PsiTherm.Printout.PsiTherm), Brivelin.PlugIns.PsiTherm.LangRes.TF.L(Brivelin.PlugIns.PsiTherm.LangRes.eLangRes.IllegalShapeWasDrawn));
+                    ret = new System.Drawing.Bitmap(typeof(Brivelin.PlugIns.PsiTherm.PsiTherm), Brivelin.PlugIns.PsiTherm.LangRes.TF.L(Brivelin.PlugIns.PsiTherm.LangRes.eLangRes.IllegalShapeWasDrawn));
 
 
                 orgelement.PsiProps.CopyValuesFrom(props);
@@ -451,7 +451,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
             catch (Exception ex)
             {
                 Brivelin.PrilaZo.Logging.Log(null, ex.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
-                return new System.Drawing.Bitmap(typeof(Brivelin.PlugIns.PsiTherm.Printout.PsiTherm), Brivelin.PlugIns.PsiTherm.LangRes.TF.L(Brivelin.PlugIns.PsiTherm.LangRes.eLangRes.IllegalShapeWasDrawn));
+                return new System.Drawing.Bitmap(typeof(Brivelin.PlugIns.PsiTherm.PsiTherm), Brivelin.PlugIns.PsiTherm.LangRes.TF.L(Brivelin.PlugIns.PsiTherm.LangRes.eLangRes.IllegalShapeWasDrawn));
             }
 
         }
@@ -655,8 +655,8 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                             {
                                 // The header has a fixed length; rooms beyond it get no header
                                 // cell.
-                                if (l2dCalcCounter < matrixItem.L2dMatrixHeader.Items.Length)
-                                    matrixItem.L2dMatrixHeader.Items[l2dCalcCounter] = prop.RoomMatrix.RoomList[l2dCalcCounter].RoomID.ToString();
+                                if (l2dCalcCounter < matrixItem.L2dMatrixHeader.values.Length)
+                                    matrixItem.L2dMatrixHeader.values[l2dCalcCounter] = prop.RoomMatrix.RoomList[l2dCalcCounter].RoomID.ToString();
                             }
 
                             matrixItem.L2dMatrixLineList.Clear();
@@ -670,7 +670,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                                     // This checks the row index, not the column index, against the
                                     // header length. Rows beyond it stay empty except for their
                                     // name and picture.
-                                    if (roomIndex < matrixItem.L2dMatrixHeader.Items.Length)
+                                    if (roomIndex < matrixItem.L2dMatrixHeader.values.Length)
                                     {
                                         // The diagonal (a room to itself) shows the localized
                                         // minus text instead of a number.
@@ -681,11 +681,11 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                                             // -0.12345 becomes -0.1234. It is then printed
                                             // negated.
                                             double heatFlowValue = (long)(prop.RoomMatrix.RoomList[roomIndex].HeatFlowList[l2dCalcCounter] * 10000.0) / 10000.0;
-                                            l2dMatrixLine.Items[l2dCalcCounter] = String.Format(Brivelin.PlugIns.PsiTherm.LangRes.TF.L(Brivelin.PlugIns.PsiTherm.LangRes.eLangRes.doubleFormat9_4), -heatFlowValue);
+                                            l2dMatrixLine.values[l2dCalcCounter] = String.Format(Brivelin.PlugIns.PsiTherm.LangRes.TF.L(Brivelin.PlugIns.PsiTherm.LangRes.eLangRes.doubleFormat9_4), -heatFlowValue);
                                         }
                                         else
                                         {
-                                            l2dMatrixLine.Items[l2dCalcCounter] = Brivelin.PlugIns.PsiTherm.LangRes.TF.L(Brivelin.PlugIns.PsiTherm.LangRes.eLangRes.minus);
+                                            l2dMatrixLine.values[l2dCalcCounter] = Brivelin.PlugIns.PsiTherm.LangRes.TF.L(Brivelin.PlugIns.PsiTherm.LangRes.eLangRes.minus);
                                         }
                                     }
                                 }
@@ -946,7 +946,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                                                 // Only the first point of each contour is marked.
                                                 // Clockwise contours get the AreaMarker text and all
                                                 // others the AreaStart text.
-                                                if (poly.Winding == Brivelin.CyMath.Geo2D.WindingDirection.Clockwise)
+                                                if (poly.Winding == Brivelin.CyMath.Util.WindingRule.Clockwise)
                                                     orientationString = Brivelin.PlugIns.PsiTherm.LangRes.ResourceHelper.GetString(Brivelin.PlugIns.PsiTherm.LangRes.eLangRes.AreaMarker);
                                                 else
                                                     orientationString = Brivelin.PlugIns.PsiTherm.LangRes.ResourceHelper.GetString(Brivelin.PlugIns.PsiTherm.LangRes.eLangRes.AreaStart);

@@ -134,7 +134,7 @@ namespace PsiMain.Printout
                         XmlNode xn52 = CreateTextXmlNode(xmlelem20, "MultiTemperatureCalculation", psiDetail.PsiProps.CalcWithMultiTemp.ToString()); // Vordefiinition
                         XmlNode xn53 = CreateTextXmlNode(xmlelem20, "ModuleCalcType", psiDetail.PsiProps.ModuleCalcType.ToString()); // Vordefiinition
 
-                        foreach (PsiThermItem psiExport in Helper_ExportPsiValue.Create_printout_Psiprint_List(psiDetail))
+                        foreach (PsiThermItem psiExport in Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController.L(psiDetail))
                         {
 
                             restartNumberForClipboard++;
@@ -269,13 +269,13 @@ namespace PsiMain.Printout
             {
 
                 XmlNode xmlelem34 = XmlDoc.CreateElement("UValue");
-                XmlNode xn311 = CreateTextXmlNode(xmlelem34, "fx", uvalueExport.Fx + "");
-                XmlNode xn312 = CreateTextXmlNode(xmlelem34, "fxLongName", uvalueExport.FxLongName + "");
-                XmlNode xn313 = CreateTextXmlNode(xmlelem34, "fxName", uvalueExport.FxName + "");
-                XmlNode xn314 = CreateTextXmlNode(xmlelem34, "Name", uvalueExport.Name + "");
-                XmlNode xn315 = CreateTextXmlNode(xmlelem34, "ShortName", uvalueExport.ShortName + "");
-                XmlNode xn316 = CreateTextXmlNode(xmlelem34, "UValueLength", uvalueExport.ValueLength + "");
-                XmlNode xn317 = CreateTextXmlNode(xmlelem34, "UValueValue", uvalueExport.ValueU + "");
+                XmlNode xn341 = CreateTextXmlNode(xmlelem34, "fx", uvalueExport.Fx + "");
+                XmlNode xn342 = CreateTextXmlNode(xmlelem34, "fxLongName", uvalueExport.FxLongName + "");
+                XmlNode xn343 = CreateTextXmlNode(xmlelem34, "fxName", uvalueExport.FxName + "");
+                XmlNode xn344 = CreateTextXmlNode(xmlelem34, "Name", uvalueExport.Name + "");
+                XmlNode xn345 = CreateTextXmlNode(xmlelem34, "ShortName", uvalueExport.ShortName + "");
+                XmlNode xn346 = CreateTextXmlNode(xmlelem34, "UValueLength", uvalueExport.ValueLength + "");
+                XmlNode xn347 = CreateTextXmlNode(xmlelem34, "UValueValue", uvalueExport.ValueU + "");
                 xmlelem33.AppendChild(xmlelem34);
 
             }
@@ -473,7 +473,7 @@ namespace PsiMain.Printout
             XmlNode xmlelem49 = XmlDoc.CreateElement("ResultsPsiValue");
             // Single-value psi results are written only without multi-temperature. ValueLength
             // below is written in every case.
-            if ((psiDetail.PsiProps.CalcType == ePsiThermTypeOfCalculation.PsiValue) && (psiDetail.PsiProps.CalcWithMultiTemp == false))
+            if ((psiDetail.PsiProps.CalcType == ePsiThermTypeOfCalculation.psiValue) && (psiDetail.PsiProps.CalcWithMultiTemp == false))
             {
                 var resultListPsiValue = psiExport.ResultsPsiValueCalculation;
                 TransferResultPsiCalculation(resultListPsiValue, psiExport, xmlelem49);
@@ -564,7 +564,7 @@ namespace PsiMain.Printout
                 var at88211 = CreateTextXmlNode(xmlelem71, "Typ", item.Typ + "");
                 // With a multi-temperature psi calculation, the text "Multi" is written instead of
                 // a single boundary heat flow.
-                if (psiDetail.PsiProps.CalcType == ePsiThermTypeOfCalculation.PsiValue && psiDetail.PsiProps.CalcWithMultiTemp)
+                if (psiDetail.PsiProps.CalcType == ePsiThermTypeOfCalculation.psiValue && psiDetail.PsiProps.CalcWithMultiTemp)
                 {
                     var qqqq = CreateTextXmlNode(xmlelem71, "HeatFlow", "Multi");
                 }
