@@ -16,7 +16,7 @@ namespace Infragistics.Win.UltraWinTabs
 namespace Infragistics.Win.UltraWinTabControl
 {
     public enum ViewStyle { Default, Standard, Office2003, Office2007, VisualStudio2005, VisualStudio2008, VisualStudio2012 }
-    public enum UltraTabControlStyle { Default, Flat, PropertyPage, VisualStudio2005, Wizard, Office2007Ribbon, VisualStudio, JustIcons }
+    public enum UltraTabControlStyle { Default, Flat, PropertyPage, VisualStudio2005, Wizard, Office2007Ribbon, VisualStudio, JustIcons, VisioOffice2003 }
 
     public class Margins
     {

@@ -16,6 +16,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 	public class HeatFlowIsoProperties : AECProperties
 													, ICloneable, ISerializable, ICyDialogPageProvider, ICyDialogDefaultsProvider
 	{
+		/// <summary>The parameter name and message CopyValuesTo throws with (the message key the
+		/// material legend's properties throw with for the same error).</summary>
+		private const string copyValuesToParameterName = "destination";
+		private const string copyValues2ndParameterError = GUIMessages.MESSAGE_CANT_CAST_TO;
+
 		/// <summary>
 		/// Initializes a new instance of the <see cref="HeatFlowIsoProperties"/> class.
 		/// </summary>

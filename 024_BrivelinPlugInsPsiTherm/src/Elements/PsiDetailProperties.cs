@@ -100,11 +100,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 		/// </summary>
 		private Color[] drawFreeIsoColor = new Color[]{Color.Red,Color.Blue};
 
-		private PictureSettingProperties pictureHatched = new PictureSettingProperties( typeof( PictureSettingProperties), 0, A.CE.M); //SurfaceType.Hatched
-		private PictureSettingProperties pictureGradient = new PictureSettingProperties( typeof( PictureSettingProperties), 0, A.CE.P); //SurfaceType.Gradient
-		private PictureSettingProperties pictureBoundary = new PictureSettingProperties( typeof( PictureSettingProperties), 0, A.CE.L); //SurfaceType.Boundary
-		private PictureSettingProperties pictureIsotherm = new PictureSettingProperties( typeof( PictureSettingProperties), 0, A.CE.T); //SurfaceType.IsothermColored
-		private PictureSettingProperties pictureHeatFlow = new PictureSettingProperties( typeof( PictureSettingProperties), 0, A.CE.W); //SurfaceType.HeatFlowOneColor
+		private PictureSettingProperties pictureHatched = new PictureSettingProperties( typeof( PictureSettingProperties), 0, (PictureSetting.BitmapType)A.CE.M); //SurfaceType.Hatched
+		private PictureSettingProperties pictureGradient = new PictureSettingProperties( typeof( PictureSettingProperties), 0, (PictureSetting.BitmapType)A.CE.P); //SurfaceType.Gradient
+		private PictureSettingProperties pictureBoundary = new PictureSettingProperties( typeof( PictureSettingProperties), 0, (PictureSetting.BitmapType)A.CE.L); //SurfaceType.Boundary
+		private PictureSettingProperties pictureIsotherm = new PictureSettingProperties( typeof( PictureSettingProperties), 0, (PictureSetting.BitmapType)A.CE.T); //SurfaceType.IsothermColored
+		private PictureSettingProperties pictureHeatFlow = new PictureSettingProperties( typeof( PictureSettingProperties), 0, (PictureSetting.BitmapType)A.CE.W); //SurfaceType.HeatFlowOneColor
 		
 		private bool calcCheckConvergence = true;
 		private bool calcAdaptiveTopologyOptimization = true;
@@ -3254,11 +3254,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 						//Löschen des Moduscodes falls vorhanden
 						str = m.Remove( i + 2);
 						str += GetCalcViewTypeName();
-						str += Resources.PsiDetailProperties_CalcViewTypeName_mm;
+						str += Properties.Resources.PsiDetailProperties_CalcViewTypeName_mm;
 					}
 					else
 					{
-						str = m + " - " + GetCalcViewTypeName()+ Resources.PsiDetailProperties_CalcViewTypeName_mm;
+						str = m + " - " + GetCalcViewTypeName()+ Properties.Resources.PsiDetailProperties_CalcViewTypeName_mm;
 					}
 				}
 			}

@@ -48,6 +48,15 @@ namespace Brivelin.PlugIns.PsiTherm.Properties {
         }
         
         /// <summary>
+        ///   Looks up a localized string named PsiDetailProperties_CalcViewTypeName_mm (the unit after the calculation view type's name).
+        /// </summary>
+        public static string PsiDetailProperties_CalcViewTypeName_mm {
+            get {
+                return ResourceManager.GetString("PsiDetailProperties_CalcViewTypeName_mm", resourceCulture);
+            }
+        }
+        
+        /// <summary>
         ///   Looks up a localized resource of type System.Drawing.Bitmap.
         /// </summary>
         public static System.Drawing.Bitmap Module16 {

@@ -228,6 +228,15 @@ namespace Brivelin.PlugIns.PsiTherm.Resources {
         }
         
         /// <summary>
+        ///   Looks up a localized string named strBaseName (the net element's undo text).
+        /// </summary>
+        public static string strBaseName {
+            get {
+                return ResourceManager.GetString("strBaseName", resourceCulture);
+            }
+        }
+        
+        /// <summary>
         ///   Sucht eine lokalisierte Zeichenfolge, die Fügt Wert der „aktuellen Position“ zum Polygon hinzu ähnelt.
         /// </summary>
         public static string strAddPointToPoly {

@@ -52,11 +52,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
                 Tool.ExclusiveMode exclusiveMode)
                 : base(doc, foil, undoText, null, exclusiveMode)
         {
-            L = Application.BaseProps.FindBaseProperties(typeof(BoundaryLegendElement)) as BoundaryLegendProperties;
+            L = Application.BaseProps.FindBaseProperties(typeof(BoundaryLegendElement), 0, typeof(BoundaryLegendProperties)) as BoundaryLegendProperties;
 
             if (L == null)
             {
-                L = new BoundaryLegendProperties(typeof(BoundaryLegendProperties));
+                L = new BoundaryLegendProperties(typeof(BoundaryLegendProperties), 0);
             }
             else
             {

@@ -125,7 +125,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
 				ColorBarElement colDia = ColorBarElement.Find(baseFoil);
 				if(colDia != null)
 				{
-					System.Windows.Forms.MessageBox.Show(ResourceHelper.GetString("tooCol_Error_Install_Text"), colDia.GetTypeName());
+					System.Windows.Forms.MessageBox.Show(ResourceHelper.GetString("tooCol_Error_Install_Text"), colDia.GetTypeName(TypeNameCase.Element));
 					return;
 				}
 
