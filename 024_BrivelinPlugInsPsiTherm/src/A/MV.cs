@@ -29,6 +29,11 @@ namespace A
         public double iz = 10.0 * Mesh2D.mc_tol_node;
         internal double Size;
         internal List<List<Vector2>> Rings = new List<List<Vector2>>();
+        /// <summary>The zone's material (its super element's), the heat flows the window cavity model of the calculation sets, and its interfaces to neighbouring zones (none in this version).</summary>
+        internal object Material { get { return io != null ? io.Material : null; } }
+        internal double HeatFlow;
+        internal double ConvectionHeatFlow;
+        internal List<Brivelin.PlugIns.PsiTherm.Elements.IAreaInterfaceHeatElement> InterfaceHeatElements = new List<Brivelin.PlugIns.PsiTherm.Elements.IAreaInterfaceHeatElement>();
         private HashSet<int> cells = new HashSet<int>();
 
         public MV(SuperElementBaseProperties props, Poly2ExList polygons, object element, Mesh2D mesh)

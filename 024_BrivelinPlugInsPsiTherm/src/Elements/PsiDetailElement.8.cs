@@ -4,6 +4,7 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyCore;
+using Brivelin.PlugIns.PsiTherm.Forms;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements
 {
@@ -157,6 +158,51 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             {
                 zone.ParentObj = this;
             }
+        }
+
+        /// <summary>
+        /// Shows the protocol of the last calculation (PsiProps.CalcProtocolStrings, which ExternCalc
+        /// stores) in the protocol window, as ExternCalc's end shows it.
+        /// </summary>
+        internal void ShowCalculationProtocol()
+        {
+            PsiThermCalcProtocol protocol = new PsiThermCalcProtocol();
+            protocol.Lines.AddRange(this.PsiProps.CalcProtocolStrings);
+            protocol.ShowInteractiv = false;
+            protocol.ButtonBreakShow = false;
+            protocol.ButtonContinueShow = true;
+            protocol.FillListView();
+            protocol.ShowDialog();
+        }
+
+        /// <summary>
+        /// The unsteady calculation (PsiProps.CalcUnsteady) is of another version: no file holds its
+        /// time loop or its results. The detail is not calculated, and the user is told so.
+        /// </summary>
+        private void ExternCalcUnsteady(IView view)
+        {
+            System.Windows.Forms.MessageBox.Show(ResourceHelper.GetString("psi_msg_CalcUnsteadyNotAvailable"), ResourceHelper.GetString(A.TF.L(771)),
+                System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information);
+        }
+
+        /// <summary>
+        /// Brings another version's power elements (heat sources given by their power) up to date
+        /// before a run. This version's heat sources are temperature boundaries that PrepareFemInput
+        /// lays on their outlines whenever the mesh is built, so there is nothing to update.
+        /// </summary>
+        private void ExternPowerElementUpdate()
+        {
+        }
+
+        /// <summary>
+        /// Limits the window cavities' conductivities by the convection EvaluateAreaHeatFlow finds in
+        /// them (another version's cavity model). No zone of this version is a cavity (MV.Material is
+        /// its building material, never a WindowArea), so nothing is limited and the calculation goes
+        /// on with the heat flow as solved.
+        /// </summary>
+        private bool LimitAreaConductivities(bool isHeatFlowConverged, ref double heatFlowPerMeter)
+        {
+            return true;
         }
     }
 }

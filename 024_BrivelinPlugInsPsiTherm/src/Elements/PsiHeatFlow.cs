@@ -593,7 +593,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 return null;
             }
 
-            args.PageDialog.Text = Brivelin.PlugIns.PsiTherm.Elements.ResourceHelper.GetString(StringID.PSITHERM_DETAIL_ELEMENT);
+            args.PageDialog.Text = Brivelin.PlugIns.PsiTherm.ResourceHelper.GetString(StringID.PSITHERM_DETAIL_ELEMENT);
 
             System.Collections.IList collection = this.AddDialogPages(args);
 
@@ -958,7 +958,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
             // Both points are passed by reference and may be changed; the text direction is taken
             // from them after the call.
-            bool convRes = MeInUn.AffinTransformFactory3(ref nodePos, ref nodePosPerp);
+            bool convRes = ModellArea.IsPoint2Left(ref nodePos, ref nodePosPerp);
 
             Vector2 textDir = nodePosPerp - nodePos;
 
@@ -1058,7 +1058,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 return null;
             }
 
-            args.PageDialog.Text = Brivelin.PlugIns.PsiTherm.Elements.ResourceHelper.GetString(StringID.PSITHERM_DETAIL_ELEMENT);
+            args.PageDialog.Text = Brivelin.PlugIns.PsiTherm.ResourceHelper.GetString(StringID.PSITHERM_DETAIL_ELEMENT);
 
             System.Collections.IList collection = this.AddDialogPages(args);
 

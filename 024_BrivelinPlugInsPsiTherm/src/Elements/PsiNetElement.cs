@@ -189,7 +189,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 						props2D.fillColorTrans = 1.0f;
 						props2D.drawIsotherms = false;
 						
-						V2DPsiTherm v2dplot = new V2DPsiTherm(plot, props2D);
+						V2DPsiTherm v2dplot = new V2DPsiTherm(plot, props2D, V2DObjectBehaviorFlags.Default);
 						viewMan.InsertV2DObject(this, v2dplot);
 					}
 				}

@@ -188,7 +188,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         {
             if (createUndoEntry)
                 Document.DocUndoManager.AddOneEntry(UndoManager.UndoType.ModifyBaseObject,
-                                                    this, PsiTherm.L._s.s2762);
+                                                    this, L._s.s2762);
             // The element is removed from the views before its points change and inserted again
             // afterwards, so the views pick up the new position.
             Document.ViewManRemove(this, true);
@@ -203,7 +203,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         {
             if (createUndoEntry)
                 Document.DocUndoManager.AddOneEntry(UndoManager.UndoType.ModifyBaseObject,
-                                                    this, PsiTherm.L._s.s2762);
+                                                    this, L._s.s2762);
             Matrix4 m = new Matrix4();
             m.InitMirrored(center, axis);
 
@@ -280,7 +280,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 Vector3 textPos = new Vector3((v1 + v2) * 0.5);
                 // GeoOrder may swap the points so the text angle comes from the ordered direction,
                 // while ldir keeps the true tail-to-tip direction used for the offset.
-                bool swapped = PointOrder.GeoOrder(ref v1, ref v2);
+                bool swapped = VectorOrder.SortAscending(ref v1, ref v2);
                 Vector2 llDir = v2 - v1;
 
                 if (txtProps == null)
@@ -403,7 +403,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             if (args.PageDialog == null)
                 return null;
 
-            args.PageDialog.Text = PsiTherm.L._s.s2762;
+            args.PageDialog.Text = L._s.s2762;
 
             IList pages = AddDialogPages(args);
             args.PageDialog.DataEventHandling = PageEventHandlingType.Transfer |
@@ -628,7 +628,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                         RayXYZ intersectLine = new RayXYZ(true, bedit.Polygon.Points[j - 1],
                                                                 bedit.Polygon.Points[j]);
 
-                        Vector3 local = RayXYZ.InterSectionTwoLines(intersectRay, intersectLine);
+                        Vector3 local = RayXYZ.InterSectionTwoLines(intersectRay, intersectLine, 0.0001);
                         if (local != null)
                         {
                             local.Tag = bedit;

@@ -25,7 +25,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
         /// Snapshot of the properties as they were when the page loaded. It is only written in the
         /// Load handler.
         /// </summary>
-        private BoundaryPropertries oldData = new BoundaryPropertries();
+        private BoundaryPropertries oldData = new BoundaryPropertries(typeof(BoundaryElement), 0, BoundaryType.free);
         /// <summary>
         /// Loaded lazily on first use, because the climatic temperatures are only needed for the
         /// factor calculation and the adaptation dialog.

@@ -36,6 +36,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
 
 		#region Constructors
 
+		public PsiModuleElementPage()
+		{
+			InitializeComponent();
+		}
+
 		public PsiModuleElementPage(bool editableModWindow)
 			:
 			this()

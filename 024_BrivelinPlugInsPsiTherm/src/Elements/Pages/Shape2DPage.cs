@@ -60,7 +60,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
 			}
 			else
 			{
-				InitializeDialogPage();
+				InitializeComponent();
 			}
 		}
 

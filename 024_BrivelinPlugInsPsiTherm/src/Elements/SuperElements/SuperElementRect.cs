@@ -138,7 +138,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
         public override string GetToolTipInfoObjectText()
         {
             string strInfo = ResourceHelper.GetString("strSuperElement");
-            SuperElementPoly.Convert(ref strInfo, this.SuperProps);
+            SuperElementPoly.AppendPropertiesInfo(ref strInfo, this.SuperProps);
             return strInfo;
         }
 
@@ -200,7 +200,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
             base.Move(translation, createUndoEntry);
 
             //translate bound polys
-            using (IPoly2ExEnumerator it = boundPolys.GetEnumerator())
+            using (System.Collections.Generic.IEnumerator<Poly2Ex> it = boundPolys.GetEnumerator())
             {
                 while (it.MoveNext())
                 {
@@ -217,7 +217,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
             Vector2 center2d = new Vector2(center.x, center.y);
 
             //rotate bound polys
-            using (IPoly2ExEnumerator it = boundPolys.GetEnumerator())
+            using (System.Collections.Generic.IEnumerator<Poly2Ex> it = boundPolys.GetEnumerator())
             {
                 while (it.MoveNext())
                 {
@@ -277,7 +277,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
                             {
                                 if (detailElement.PsiProps.DrawFillElements ||
                                     tempFillSchematic)
-                                    SuperElementPoly.Insert2DRep(this, viewMan, lp, fp,
+                                    SuperElementPoly.InsertBoundPolys(this, viewMan, lp, fp,
                                         V2DObjectBehaviorFlags.Default);
                                 else
                                 {
@@ -288,7 +288,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
                                         (float)Math.Max(0.1f, lp.Width),
                                         Color.Gray);
 
-                                    PsiDetailElement.Insert2DRep(this, boundPolys,
+                                    PsiDetailElement.Insert2DRepBoundaryCurve(this, boundPolys,
                                         viewMan, thinLP);
                                 }
                             }
@@ -433,7 +433,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
         {
             System.Collections.IList retList = base.GetDataFromObject(deepCopyDataObjects);
 
-            using (IBasePropertiesEnumerator it = this.Properties.GetEnumerator())
+            IBasePropertiesEnumerator it = this.Properties.GetEnumerator();
             {
                 while (it.MoveNext())
                 {
@@ -527,7 +527,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
         {
             get
             {
-                using (IBasePropertiesEnumerator it = base.objectProps.GetEnumerator())
+                IBasePropertiesEnumerator it = base.objectProps.GetEnumerator();
                 {
                     while (it.MoveNext())
                     {

@@ -28,8 +28,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 
             try
             {
-                ToolUValue toolUValue;
-                toolUValue = this.Tool as ToolUValue;
+                A.ToolUValueSection toolUValue;
+                toolUValue = this.Tool as A.ToolUValueSection;
                 if (toolUValue != null)
                 {
                     if (viewMap.ViewMan != ((Tool)toolUValue).StartViewMap.ViewMan)
@@ -55,7 +55,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                         return; 
                     }
 
-                    if (toolUValue.Line == null)
+                    if (toolUValue.SnapLine == null)
                     {
                         return;   
                     }
@@ -63,14 +63,14 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                     Vector3 v3dCourserPos = new Vector3(toolUValue.Direction.x, toolUValue.Direction.y, 0);    //Vertex C
                     
                     // The cursor is projected onto the reference line; z is dropped.
-                    Vector3 v3dRefLinePoint = new Vector3(toolUValue.Line.PerpendicularPoint(new Vector2(point)));     //Vertex A
+                    Vector3 v3dRefLinePoint = new Vector3(toolUValue.SnapLine.PerpendicularPoint(new Vector2(point)));     //Vertex A
                     Vector3 v3dRefLineDirStartEndPoint = v3dRefLinePoint + v3dCourserPos;  //Vertex B
 
                     // Frame at the foot point, aligned with Direction, placing the arrow drawn at
                     // the origin.
                     Matrix4 m = new Matrix4(Matrix34.FromTwoPoints(v3dRefLinePoint, v3dRefLineDirStartEndPoint));
 
-                    Poly2 pol = toolUValue.Line.GetArrowPolyLocationZero(toolUValue.Line);
+                    Poly2 pol = toolUValue.UValueProps.GetArrowPolyLocationZero(toolUValue.ExtendedLength);
                     pol.Transform(m);
 
                     for (Int32 i = 0; i < pol.Points.Count; i++)

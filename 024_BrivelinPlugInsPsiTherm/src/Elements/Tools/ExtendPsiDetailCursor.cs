@@ -75,7 +75,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                        
                         #region Polys
 
-                        using (IIBaseObjectEnumerator hittedObjectsEnumerator = detailToll.HittedObjects.GetEnumerator())
+                        IIBaseObjectEnumerator hittedObjectsEnumerator = detailToll.HittedObjects.GetEnumerator();
                         {
                             while (hittedObjectsEnumerator.MoveNext())
                             {
@@ -85,7 +85,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                                 // Only the extended polygon is drawn; the contour filled in by T
                                 // is not used here, and objects for which T returns false are
                                 // skipped.
-                                if (detailToll.T(hittedObject, ref contourPoly3, ref extenedPoly3))
+                                if (detailToll.TransformObject(hittedObject, ref contourPoly3, ref extenedPoly3))
                                 {
                                     Lines3DAddPoly(extenedPoly3);
                                 }
@@ -112,14 +112,14 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                             detailToll.UpdateTranslation(point);
                             #region Polys
 
-                            using (IIBaseObjectEnumerator hittedObjectsEnumerator = detailToll.HittedObjects.GetEnumerator())
+                            IIBaseObjectEnumerator hittedObjectsEnumerator = detailToll.HittedObjects.GetEnumerator();
                             {
                                 while (hittedObjectsEnumerator.MoveNext())
                                 {
                                     CyCore.BaseObject hittedObject = (CyCore.BaseObject)hittedObjectsEnumerator.Current;
                                     Poly3 contourPoly3 = null;
                                     Poly3 extenedPoly3 = null;
-                                    if (detailToll.T(hittedObject, ref contourPoly3, ref extenedPoly3))
+                                    if (detailToll.DefinePoly3Safely(hittedObject, ref contourPoly3, ref extenedPoly3))
                                     {
                                         Lines3DAddPoly(extenedPoly3);
                                     }

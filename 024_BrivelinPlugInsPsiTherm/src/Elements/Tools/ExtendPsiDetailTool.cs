@@ -428,7 +428,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 						{
 							var l12 = new Line3(V1t.Clone() as Vector3, V2t.Clone() as Vector3);
 							var inter = l11.Intersection(l12);
-							if (inter != null && inter.IsIntersecting) V2.CopyValuesFrom(inter.Intersection3);
+							if (inter.IsIntersecting) V2.CopyValuesFrom(inter.Intersection3);
 							else { if (!V2v.trans) V2.Translate(translation); } // kein Schnitt
 						}
 						if (!V4v.v)
@@ -436,7 +436,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 
 							var l22 = new Line3(V3t.Clone() as Vector3, V4t.Clone() as Vector3);
 							var inter = l11.Intersection(l22);
-							if (inter != null && inter.IsIntersecting) V3.CopyValuesFrom(inter.Intersection3);
+							if (inter.IsIntersecting) V3.CopyValuesFrom(inter.Intersection3);
 							else { if (!V3v.trans) V3.Translate(translation); } // kein Schnitt
 						}
 						continue;

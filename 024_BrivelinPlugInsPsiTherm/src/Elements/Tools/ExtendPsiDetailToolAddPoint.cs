@@ -513,7 +513,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
         {
             // Fails if element is null, which happens when no detail element was found for the
             // foil.
-            Bauteil_Analyse_Dll.ZF.FillSE2List(viewElements, ((BGroup)element.Foil).BaseObjectList);
+            LocationHelper.ToPoly2List(viewElements, ((BGroup)element.Foil).BaseObjectList);
             
         }
 

@@ -62,7 +62,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools {
 
         private void CreatePentagonCursor() {
             cursor = new CursorCrossSection(this, CursorStandard.CursorType.Select);
-            ((Brivelin.CyCore.Cursors.CursorControlled)cursor).Tool = this;
+            ((Brivelin.CyCore.Cursors.Cursor)cursor).Tool = this;
         }
 
         /// <summary>

@@ -10,6 +10,7 @@ using Brivelin.PrilaZo;
 using Brivelin.CyCore.UndoRedo;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.PlugIns.PsiTherm.V2D;
+using Brivelin.CyCore.V2D;
 
 
 namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
@@ -142,12 +143,12 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                     if (skin != null)
                     {
                         skin.AddReferenceToSuperelement(mod);
-                        skin.SetZOrder(null);
+                        skin.CalcBoundContour(null);
 
                         // Removing and inserting again refreshes the views after the z-order
                         // change.
-                        document.ViewManRemove(mod);
-                        document.ViewManInsert(mod);
+                        document.ViewManRemove(mod, true);
+                        document.ViewManInsert(mod, true);
                     }
                     
                     document.DocUndoManager.CloseEntry();

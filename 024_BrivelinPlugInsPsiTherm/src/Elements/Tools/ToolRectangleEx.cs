@@ -92,7 +92,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
       
       internal  void GetBoundPolygons()
       {
-           PolygonFinder.GetPolygons(boundPolys, detailElement.Foil.BaseObjectList);   
+           LocationHelper.ToPoly2List(boundPolys, detailElement.Foil.BaseObjectList);   
       }
 
       /// <summary> Replaces the cursor for the tool. This method is called from the
@@ -109,7 +109,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
             // aborts; the unsnapped point is drawn instead.
             if (CurrentPoint != null)
             {
-               Vector2 snapPoint = PolygonFinder.SnapToCurve(startViewMap, detailElement, boundPolys, CurrentPoint);
+               Vector2 snapPoint = LocationHelper.GetClosetPointByMultiplePoly2List_InViewMapC(startViewMap, detailElement, boundPolys, CurrentPoint);
                if (snapPoint != null)
                {
                   CurrentPoint.x = snapPoint.x;
@@ -133,7 +133,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
       protected override Tool.Result TransferPoint(Vector3 point)
       {
          // Snap cursor if applicable.
-         Vector2 snapPoint = PolygonFinder.SnapToCurve(startViewMap, detailElement, boundPolys, point);
+         Vector2 snapPoint = LocationHelper.GetClosetPointByMultiplePoly2List_InViewMapC(startViewMap, detailElement, boundPolys, point);
          if (snapPoint != null)
          {
              point.x = snapPoint.x;

@@ -226,12 +226,12 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 
                             // Fills the label properties from the detail at the picked point
                             // before the cursor preview uses them.
-                            TemperatureLabel.YL(this.detailElement, Points[0], TextLabelProps, TextProps);
+                            TemperatureLabel.UpdateTextLabelValues(this.detailElement, Points[0], TextLabelProps, TextProps);
 
 
 
                             Text.CursorTemperatureLabel cursorTP = cursor as Text.CursorTemperatureLabel;
-                            if (cursorTP != null) cursorTP.L(currentViewMap.View, TextProps);
+                            if (cursorTP != null) cursorTP.CalcLabelSizes(currentViewMap.View, TextProps);
                         }
                     }
 				}
