@@ -36,7 +36,10 @@ namespace Brivelin.DalraVel
         MOUSEMOVE,
         MOUSEUP,
         // names of another version 010 uses
-        ToolClick = click
+        ToolClick = click,
+        // names of another version 024 uses
+        IsVerticalToolbarVisibleAfterInitializeComponent,
+        ShowTooltip_ForToolButton
     }
 
     /// <summary>

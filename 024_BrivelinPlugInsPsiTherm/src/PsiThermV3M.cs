@@ -583,7 +583,7 @@ namespace Brivelin.PlugIns.PsiTherm
                         bool IsPsiThermSymbol = false;
                         // One plug-in element among the symbol's objects is enough to treat the
                         // whole symbol as a plug-in symbol.
-                        foreach (IV2DObject V2DObject in Sender.V2DObjects)
+                        foreach (Brivelin.CyCore.V2D.V2DObject V2DObject in Sender.V2DObjects)
                         {
                             if (V2DObject is IV2DPsiThermElement)
                             {
@@ -704,7 +704,7 @@ namespace Brivelin.PlugIns.PsiTherm
                     {
                         if (aView.Document != null)
                         {
-                            Tool MyTool = new PsiToolRectangle(
+                            Tool MyTool = new ToolRectangleEx(
                                                                         aView.Document,
                                                                         aView.ActiveFoil,
                                                                         ResourceHelper.GetString(Resources.Strings.strCommandWindowRect),
@@ -739,7 +739,7 @@ namespace Brivelin.PlugIns.PsiTherm
                     {
                         if (aView.Document != null)
                         {
-                            Tool MyTool = new PsiToolPolygon(
+                            Tool MyTool = new SuperElementPolyTool(
                                                                     aView.Document,
                                                                     aView.ActiveFoil,
                                                                     ResourceHelper.GetString(Resources.Strings.strNewElementLbl),

@@ -332,7 +332,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                 PsiDetailView psiView = PsiDetailView.FromControl(this);
                 // Es wird direkt berechnet
                 psiView.PsiDetailElement.PsiProps.CalcWithFemCalculation = true;
-                psiView.PsiDetailElement.IniCalc(null);
+                psiView.PsiDetailElement.ExternCalc(psiView.View, false);
                 CalcL2DMatrixCrtl.InitDataGridView(psiView, this, m_DataGridView, m_RoomColumn);
                 SetAvailability();
             }

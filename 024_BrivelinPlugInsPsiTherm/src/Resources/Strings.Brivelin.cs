@@ -3603,5 +3603,167 @@ namespace Brivelin.PlugIns.PsiTherm.Resources {
                 return ResourceManager.GetString("strWrongNumber", resourceCulture);
             }
         }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strBorderLegPage.
+        /// </summary>
+        public static string strBorderLegPage {
+            get {
+                return ResourceManager.GetString("strBorderLegPage", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strClassificationBoundary.
+        /// </summary>
+        public static string strClassificationBoundary {
+            get {
+                return ResourceManager.GetString("strClassificationBoundary", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strClassificationSuperElements.
+        /// </summary>
+        public static string strClassificationSuperElements {
+            get {
+                return ResourceManager.GetString("strClassificationSuperElements", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strColorBarSetup.
+        /// </summary>
+        public static string strColorBarSetup {
+            get {
+                return ResourceManager.GetString("strColorBarSetup", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strCommandGetGenISOPos.
+        /// </summary>
+        public static string strCommandGetGenISOPos {
+            get {
+                return ResourceManager.GetString("strCommandGetGenISOPos", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strCommandInsertExternBoundaryLine.
+        /// </summary>
+        public static string strCommandInsertExternBoundaryLine {
+            get {
+                return ResourceManager.GetString("strCommandInsertExternBoundaryLine", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strCommandWindowRect.
+        /// </summary>
+        public static string strCommandWindowRect {
+            get {
+                return ResourceManager.GetString("strCommandWindowRect", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strCyPsiThermHelp.
+        /// </summary>
+        public static string strCyPsiThermHelp {
+            get {
+                return ResourceManager.GetString("strCyPsiThermHelp", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strDetailLbl.
+        /// </summary>
+        public static string strDetailLbl {
+            get {
+                return ResourceManager.GetString("strDetailLbl", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strGeometrieSetting.
+        /// </summary>
+        public static string strGeometrieSetting {
+            get {
+                return ResourceManager.GetString("strGeometrieSetting", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strHeatSource.
+        /// </summary>
+        public static string strHeatSource {
+            get {
+                return ResourceManager.GetString("strHeatSource", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strHeatSourceHeadType1.
+        /// </summary>
+        public static string strHeatSourceHeadType1 {
+            get {
+                return ResourceManager.GetString("strHeatSourceHeadType1", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strMatLegendCaption.
+        /// </summary>
+        public static string strMatLegendCaption {
+            get {
+                return ResourceManager.GetString("strMatLegendCaption", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strNewElementLbl.
+        /// </summary>
+        public static string strNewElementLbl {
+            get {
+                return ResourceManager.GetString("strNewElementLbl", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strPsiDetail.
+        /// </summary>
+        public static string strPsiDetail {
+            get {
+                return ResourceManager.GetString("strPsiDetail", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strToolTipUse.
+        /// </summary>
+        public static string strToolTipUse {
+            get {
+                return ResourceManager.GetString("strToolTipUse", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strToolTipUseNotAvailable.
+        /// </summary>
+        public static string strToolTipUseNotAvailable {
+            get {
+                return ResourceManager.GetString("strToolTipUseNotAvailable", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Sucht eine lokalisierte Zeichenfolge für strUSctionProp.
+        /// </summary>
+        public static string strUSctionProp {
+            get {
+                return ResourceManager.GetString("strUSctionProp", resourceCulture);
+            }
+        }
     }
 }
