@@ -150,7 +150,7 @@ namespace Brivelin.PlugIns.PsiTherm
                     // Whether the module page opens in module mode depends on the active detail,
                     // not on the sender. With no active detail the page is built as if no module
                     // element were open.
-                    PsiDetailElement moduleParentElement = bh.FindActivePsiDetail();
+                    PsiDetailElement moduleParentElement = bh.aqi();
                     bool IsOpenMoudleElement = (moduleParentElement != null) ? moduleParentElement.PsiProps.Modus == ePsiThermModus.psiTherm_Module : false;
 
                     PsiModuleProperties MyProps = sender as PsiModuleProperties;
@@ -330,7 +330,7 @@ namespace Brivelin.PlugIns.PsiTherm
 
                     Application.MDIParent.ActivateToolboxItem(bh);
 
-                    EnableDisableButtonModuleElementToolBar(true);
+                    L(true);
 
                     // The plug-in tools are added to the main toolbar only once. The flag is
                     // cleared again in MyPsiTherm_EndNew, so after a new document the next detail
@@ -352,7 +352,7 @@ namespace Brivelin.PlugIns.PsiTherm
                 {
                     Application.MDIParent.ActivateToolboxItemDocViewer();
 
-                    EnableDisableButtonModuleElementToolBar(false);
+                    L(false);
                 }
             }
             catch (Exception ex)
@@ -378,7 +378,7 @@ namespace Brivelin.PlugIns.PsiTherm
                 // on demand before anything below uses it.
                 if (bh == null)
                 {
-                    CreatePsiThermInstance();
+                    P();
                 }
 
                 // Wenn die "normale" Ansicht (with Ribbon-Bar Schalter im Einstellungs Dialog)
@@ -391,7 +391,7 @@ namespace Brivelin.PlugIns.PsiTherm
                     {
                         if (Application.ActiveViewMan.ViewManKey != VIEMAN_PSIDETAIL_GUID)
                         {
-                            EnableDisableButtonModuleElementToolBar(false);
+                            L(false);
                         }
                     }
                 }
@@ -466,7 +466,7 @@ namespace Brivelin.PlugIns.PsiTherm
         {
             try
             {
-                PsiDetailElement MyActivePsiDetail = bh.FindActivePsiDetail();
+                PsiDetailElement MyActivePsiDetail = bh.aqi();
 
                 ePsiThermModus MyModus = MyActivePsiDetail.PsiProps.Modus;
 
@@ -479,7 +479,7 @@ namespace Brivelin.PlugIns.PsiTherm
                         // an existing name is never replaced.
                         if (String.IsNullOrEmpty(e.Document.DocumentFileName))
                         {
-                            PsiDetailElement MyPsiDetail = FindActivePsiDetail();
+                            PsiDetailElement MyPsiDetail = aoh();
                             //Sobald neues PSIDetail erstellt wird
                             if (MyPsiDetail != null && MyPsiDetail.PsiProps != null)
                             {
@@ -488,7 +488,7 @@ namespace Brivelin.PlugIns.PsiTherm
                                 if (String.IsNullOrEmpty(MyPsiDetail.PsiProps.GenePosNum) 
                                     || String.IsNullOrEmpty(MyPsiDetail.PsiProps.GenePosName1))
                                 {
-                                    BuildDefaultPSIDetailInDoc(MyPsiDetail.PsiProps);
+                                    L(MyPsiDetail.PsiProps);
                                 }
  
                                 // Example: number "12" and name "Wall/Base" give "12 Wall/Base".

@@ -43,6 +43,7 @@ namespace Infragistics.Win.Misc
         /// <summary>Kept as given; the stand-in draws the label's own border.</summary>
         public UIElementBorderStyle BorderStyleInner { get; set; }
         public bool WrapText { get; set; }
+        public bool UseAppStyling { get; set; }
     }
 
     /// <summary>Shows a control in a drop-down below a given point or control and closes it again.</summary>

@@ -360,6 +360,8 @@ namespace Infragistics.Win
         public ValueListItemsCollection ValueListItems { get; }
         public ValueListSortStyle SortStyle { get; set; }
         public int SelectedIndex { get; set; } = -1;
+        /// <summary>The item at SelectedIndex, null when none is selected.</summary>
+        public ValueListItem SelectedItem { get { return SelectedIndex >= 0 && SelectedIndex < ValueListItems.Count ? ValueListItems[SelectedIndex] : null; } }
         public int DropDownListWidth { get; set; }
         public int MaxDropDownItems { get; set; }
     }
