@@ -28,15 +28,22 @@ namespace Infragistics.Win.Misc
         public bool AcceptsFocus { get { return GetStyle(ControlStyles.Selectable); } set { SetStyle(ControlStyles.Selectable, value); } }
         public bool ShowFocusRect { get; set; }
         public bool WrapText { get; set; }
+        public bool UseAppStyling { get; set; }
+    }
+
+    /// <summary>The base of the label: a label with an appearance.</summary>
+    public class ControlBase : Label
+    {
+        public Appearance Appearance { get; set; } = new Appearance();
     }
 
     /// <summary>A label.</summary>
-    public class UltraLabel : Label
+    public class UltraLabel : ControlBase
     {
-        public Appearance Appearance { get; set; } = new Appearance();
         /// <summary>Kept as given; the stand-in draws the label's own border.</summary>
         public UIElementBorderStyle BorderStyleInner { get; set; }
         public bool WrapText { get; set; }
+        public bool UseAppStyling { get; set; }
     }
 
     /// <summary>Shows a control in a drop-down below a given point or control and closes it again.</summary>
