@@ -104,6 +104,7 @@ namespace Brivelin.CyGUI.Base
         ACCEPTED = Ok,
         FAILURE = Failure,
         NothingDone = NoOperation,
+        Successful = Success,
         ControlsFilledIn,
         Correct,
         DataFilledIn,

@@ -21,24 +21,24 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
          PsiDetailProperties psiDetailProps_1 = (_psiDetailProps.Clone() as PsiDetailProperties);
          psiDetailProps_1.CalcType = ePsiThermTypeOfCalculation.psiValue;
          psiDetailProps_1.CalcWithMultiTemp = false;
-         string part_1 = PsiTherm.ThermPsiTherm.GetFilenameToPrintForPage3(psiDetailProps_1);
+         string part_1 = FuExport.PsiExportController.GetFilenameToPrintForPage3(psiDetailProps_1);
          _ultraLabel5.Text = part_1;
 
          // Each block sets both flags, so the result does not depend on the block before it.
          psiDetailProps_1.CalcType = ePsiThermTypeOfCalculation.psiValue;
          psiDetailProps_1.CalcWithMultiTemp = true;
-         string part_2 = PsiTherm.ThermPsiTherm.GetFilenameToPrintForPage3(psiDetailProps_1);
+         string part_2 = FuExport.PsiExportController.GetFilenameToPrintForPage3(psiDetailProps_1);
          _ultraLabel7.Text = part_2;
 
          psiDetailProps_1.CalcType = ePsiThermTypeOfCalculation.fValue;
          psiDetailProps_1.CalcWithMultiTemp = false;
-         string part_3 = PsiTherm.ThermPsiTherm.GetFilenameToPrintForPage3(psiDetailProps_1);
+         string part_3 = FuExport.PsiExportController.GetFilenameToPrintForPage3(psiDetailProps_1);
          _ultraLabel8.Text = part_3;
       }
 
       void _ultraButton1_Click(object sender, System.EventArgs e)
       {
-         if (!PsiTherm.ThermPsiTherm.ChoseOtherTemplate(
+         if (!FuExport.PsiExportController.ChoseOtherTemplate(
             ePsiThermTypeOfCalculation.psiValue, false, _psiDetailProps))
          {
             // The labels are refreshed only when ChoseOtherTemplate returns true.
@@ -49,7 +49,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
       void _ultraButton5_Click(object sender, System.EventArgs e)
       {
-         if (!PsiTherm.ThermPsiTherm.ChoseOtherTemplate(
+         if (!FuExport.PsiExportController.ChoseOtherTemplate(
             ePsiThermTypeOfCalculation.psiValue, true, _psiDetailProps))
          {
             return;
@@ -59,7 +59,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
       void _ultraButton6_Click(object sender, System.EventArgs e)
       {
-         if (!PsiTherm.ThermPsiTherm.ChoseOtherTemplate(
+         if (!FuExport.PsiExportController.ChoseOtherTemplate(
             ePsiThermTypeOfCalculation.fValue, false, _psiDetailProps))
          {
             return;

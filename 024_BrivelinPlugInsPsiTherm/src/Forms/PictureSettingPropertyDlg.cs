@@ -254,7 +254,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             // One combo entry is added per distinct BitmapType, taken from the first setting of
             // that type and in list order. cbType_ValueChanged uses the selected combo index as
             // the index into m_lstPropeties.
-            List<AssistantType> lstTypeAssi = new List<AssistantType>();
+            List<PictureSetting.BitmapType> lstTypeAssi = new List<PictureSetting.BitmapType>();
             foreach (PictureSettingProperties setting in m_lstPropeties)
             {
                 if (!lstTypeAssi.Contains(setting.BitmapType))

@@ -90,8 +90,8 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
       m_fxList.Clear();
       this.list_type_of_sourface_temperature_combobox.Items.Clear();
       // Entries with Id -1 are left out. ComboIndex records each entry's position in the combo
-      // box, which can differ from its position in PsiInformation.Fxlist.
-      foreach( BoundaryFxEntry boundFx in PsiInformation.Fxlist )
+      // box, which can differ from its position in PsiTherm.Boundary4108Table.Fxlist.
+      foreach( BoundaryFxEntry boundFx in PsiTherm.Boundary4108Table.Fxlist )
       {
         if( boundFx.Id != -1 )
         {

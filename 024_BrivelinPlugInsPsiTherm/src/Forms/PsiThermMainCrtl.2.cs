@@ -26,7 +26,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
         private void transferDataDrawing(bool output)
         {
-            PsiDetailProperties psiDetailProps = _getPsiDetailProperties();
+            PsiDetailProperties psiDetailProps = GetPsiDetailProperties();
             if (psiDetailProps == null)
                 return;
 
@@ -134,7 +134,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
         private void transferDataCalculation(bool output)
         {
-            PsiDetailProperties psiDetailProps = _getPsiDetailProperties();
+            PsiDetailProperties psiDetailProps = GetPsiDetailProperties();
             if (psiDetailProps == null)
                 return;
 
@@ -218,7 +218,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
         private void transferDataText(bool output)
         {
-            PsiDetailProperties psiDetailProps = _getPsiDetailProperties();
+            PsiDetailProperties psiDetailProps = GetPsiDetailProperties();
             if (psiDetailProps == null)
                 return;
 
@@ -250,7 +250,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
         private void transferDataOther(bool output)
         {
-            PsiDetailProperties psiDetailProps = _getPsiDetailProperties();
+            PsiDetailProperties psiDetailProps = GetPsiDetailProperties();
             if (psiDetailProps == null)
                 return;
 
@@ -265,7 +265,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
         private void transferDataFogi(bool input)
         {
-            PsiDetailProperties psiDetailProps = _getPsiDetailProperties();
+            PsiDetailProperties psiDetailProps = GetPsiDetailProperties();
             if (psiDetailProps == null)
                 return;
 
@@ -346,9 +346,9 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
 
 
-        private PsiDetailProperties _getPsiDetailProperties()
+        private PsiDetailProperties GetPsiDetailProperties()
         {
-            PsiDetailProperties psiDetailProps = m_PsiDetailProps as PsiDetailProperties;
+            PsiDetailProperties psiDetailProps = _dialogData as PsiDetailProperties;
             if (psiDetailProps == null)
             {
                 BasePropertiesCollList list = Application.BaseProps.FindBasePropertiesList(typeof(PsiDetailElement), 0);
@@ -361,7 +361,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                             // Without a stored reference, each call returns a fresh clone of the
                             // first PsiDetailProperties found. Writes made to the clone are lost
                             // unless the caller keeps it, which OnLayout does by storing it in
-                            // m_PsiDetailProps. Returns null when the list holds no
+                            // _dialogData. Returns null when the list holds no
                             // PsiDetailProperties.
                             return (baseProps as PsiDetailProperties).Clone() as PsiDetailProperties;
                         }
@@ -378,7 +378,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
         /// Uebergabe der Daten vom Dialog zum eigentlichen Inhalt und umgekehrt
         /// </summary>
         /// <param name="output"></param>
-        internal UpdateDialogDataResult transferData(bool output)
+        internal UpdateDialogDataResult UpdateDialogData(bool output)
         {
             try
             {
@@ -387,7 +387,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 if (m_bExternUpdating)
                     return UpdateDialogDataResult.None;
 
-                PsiDetailProperties psiDetailProps = _getPsiDetailProperties();
+                PsiDetailProperties psiDetailProps = GetPsiDetailProperties();
                 _beforeTransferData(psiDetailProps);
 
                 // The flag is raised before any control is written, so the CheckedChanged and
@@ -418,7 +418,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 }
 
                 
-                PsiDetailElement dElement = _getPsiDetailElement();
+                PsiDetailElement dElement = GetElement();
 
                 mCalcFRsiMinLabel.Visible = true;
                 m_bExternUpdating = false;
@@ -474,11 +474,11 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 // The properties are held by reference, so later writes go straight into the
                 // caller's object. The flag is cleared first so that the load below is not
                 // skipped.
-                m_PsiDetailProps = psiProps;      // Referenzspeicherung.
-                m_TheView = theView;
+                _dialogData = psiProps;      // Referenzspeicherung.
+                _view = theView;
 
                 m_bExternUpdating = false;
-                UpdateDialogDataResult transferResult = transferData(false);
+                UpdateDialogDataResult transferResult = UpdateDialogData(false);
             }
             catch (Exception ex)
             {
@@ -492,18 +492,18 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
             mCalcFRsiMinLabel.Visible = true;
             m_bExternUpdating = false;
-            PsiDetailProperties psiDetailProps = m_PsiDetailProps as PsiDetailProperties;
+            PsiDetailProperties psiDetailProps = _dialogData as PsiDetailProperties;
             if ( psiDetailProps == null)
             {
-                psiDetailProps = _getPsiDetailProperties();
+                psiDetailProps = GetPsiDetailProperties();
                 if (psiDetailProps != null)
                 {
-                    m_PsiDetailProps = psiDetailProps;
+                    _dialogData = psiDetailProps;
                     // Properties found through the lookup are kept for later calls, and their
                     // drawing-elements mode is set to 3 before the first load.
                     psiDetailProps.SetDrawingElementsModus(3);
 
-                    transferData(false);
+                    UpdateDialogData(false);
                 }
             }
             
@@ -527,7 +527,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
         /// <param name="e"></param>
         private void mDrawPropsEx_Click(object sender, EventArgs e)
         {
-            PsiDetailProperties psiDetailProps = _getPsiDetailProperties();
+            PsiDetailProperties psiDetailProps = GetPsiDetailProperties();
             if (psiDetailProps == null)
                 return;
 
@@ -594,7 +594,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
         /// <param name="e"></param>
         private void mBoundaryDrawingProps_Click(object sender, EventArgs e)
         {
-            PsiDetailProperties psiDetailProps = _getPsiDetailProperties();
+            PsiDetailProperties psiDetailProps = GetPsiDetailProperties();
             if (psiDetailProps == null)
                 return;
 
@@ -636,7 +636,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
         private void mDrawPropsExLetting_Click(object sender, EventArgs e)
         {
-            PsiDetailProperties psiDetailProps = _getPsiDetailProperties();
+            PsiDetailProperties psiDetailProps = GetPsiDetailProperties();
             if (psiDetailProps == null)
                 return;
 
@@ -672,15 +672,15 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                     // the settings themselves stay changed.
                     if (!_check_ResetCalculation(ResourceHelper.GetString(ResourceHandler.IDR_CL_DLG_Default_QU_ResetCalculation)))
                    {
-                        UpdateDialogDataResult transferResult = transferData(false);
+                        UpdateDialogDataResult transferResult = UpdateDialogData(false);
                         return;
                     }
                     this.OnClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClick));
-                    // transferData(true) pushes the form into the properties; the eClick before it
+                    // UpdateDialogData(true) pushes the form into the properties; the eClick before it
                     // and eClickedAndClearMesh after it let listeners bracket the change and drop
                     // the existing mesh. Keep this order in every handler that resets the
                     // calculation.
-                    transferData(true);   // Hier wird als Nebeneffekt das Mesh wieder gelöscht.
+                    UpdateDialogData(true);   // Hier wird als Nebeneffekt das Mesh wieder gelöscht.
                     this.OnClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClickedAndClearMesh));
                 }
             }
@@ -691,7 +691,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
             if (!m_bExternUpdating)
             {
-                PsiDetailProperties psiDetailProps = _getPsiDetailProperties();
+                PsiDetailProperties psiDetailProps = GetPsiDetailProperties();
                 if (psiDetailProps != null)
                 {
                     if (psiDetailProps.DrawFillColor == true) // Die Minimierungsdarstellung ist Priori
@@ -711,7 +711,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 }
 
                 OnClickedChange(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClick));
-                UpdateDialogDataResult transferResult = transferData(true);
+                UpdateDialogDataResult transferResult = UpdateDialogData(true);
                 OnClickedChange(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClicked));
             }
         }
@@ -722,7 +722,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
             if (!m_bExternUpdating)
             {
-                PsiDetailProperties psiDetailProps = _getPsiDetailProperties();
+                PsiDetailProperties psiDetailProps = GetPsiDetailProperties();
                 if (psiDetailProps != null)
                 {
                     if (psiDetailProps.DrawHeatFlow == true) // Die Optimierungsdarstellung ist Priori
@@ -742,7 +742,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 }
 
                 OnClickedChange(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClick));
-                UpdateDialogDataResult transferResult = transferData(true);
+                UpdateDialogDataResult transferResult = UpdateDialogData(true);
                 OnClickedChange(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClicked));
             }
         }
@@ -752,7 +752,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             if (!m_bExternUpdating)
             {
                 OnClickedChange(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClick));
-                UpdateDialogDataResult transferResult = transferData(true);
+                UpdateDialogDataResult transferResult = UpdateDialogData(true);
                 OnClickedChange(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClicked));
 				Application.MDIForm.Refresh();
             }
@@ -795,7 +795,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             if (theview == null)
                 return true;
 
-            PsiDetailElement dElement = PsiDetailElement.Find(theview.ViewMap.ViewFoil.BaseObjectList as BaseObjectList);
+            PsiDetailElement dElement = PsiDetailElement.Find(theview.ViewMap.ViewFoil.BaseObjectList as BaseObjectCollList);
             if (dElement != null)
             {
                 if (dElement.FemPlot != null)
@@ -821,7 +821,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                     if (PsiTherm.AECPEID == 3)
                     {
                         System.Windows.Forms.MessageBox.Show(ResourceHelper.GetString(ResourceHandler.IDR_CL_DLG_Warning_QU_InvalidDialogCall));
-                        UpdateDialogDataResult transferResult0 = transferData(false);
+                        UpdateDialogDataResult transferResult0 = UpdateDialogData(false);
 
                         return;
                     }
@@ -829,7 +829,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                     // properties, so the radio selection snaps back.
                     if (!_check_ResetCalculation(ResourceHelper.GetString(ResourceHandler.IDR_CL_DLG_Default_QU_ResetCalculation)))
                     {
-                        UpdateDialogDataResult transferResult0 = transferData(false);
+                        UpdateDialogDataResult transferResult0 = UpdateDialogData(false);
                         return;
                     }
                     // Index 2 (wall and sole) only shows a message and reverts the selection, so
@@ -837,12 +837,12 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                     if (mDlgCalcTypePsiF.CheckedIndex == 2)
                     {
                         DialogResult msgRopt = System.Windows.Forms.MessageBox.Show(ResourceHelper.GetString(ResourceHandler.IDR_CL_DLG_Warning_AP_EditorAppDeprecated));
-                        UpdateDialogDataResult transferResult1 = transferData(false);
+                        UpdateDialogDataResult transferResult1 = UpdateDialogData(false);
                         return;
                     }
 
                     this.OnClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClick));
-                    UpdateDialogDataResult transferResult = transferData(true);   // Hier wird als Nebeneffekt das Mesh wieder gelöscht.
+                    UpdateDialogDataResult transferResult = UpdateDialogData(true);   // Hier wird als Nebeneffekt das Mesh wieder gelöscht.
                     this.OnClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClickedAndClearMesh));
                 
             }
@@ -861,7 +861,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 if (!m_bExternUpdating)
                 {
                     this.OnClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClick));
-                    UpdateDialogDataResult transferResult = transferData(true);   // Hier wird als Nebeneffekt das Mesh wieder gelöscht.
+                    UpdateDialogDataResult transferResult = UpdateDialogData(true);   // Hier wird als Nebeneffekt das Mesh wieder gelöscht.
                     this.OnClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClickedAndClearMesh));
                 }
             }
@@ -878,7 +878,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 if (!m_bExternUpdating)
                 {
                     this.OnClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClick));
-                    UpdateDialogDataResult transferResult = transferData(true);   // Hier wird als Nebeneffekt das Mesh wieder gelöscht.
+                    UpdateDialogDataResult transferResult = UpdateDialogData(true);   // Hier wird als Nebeneffekt das Mesh wieder gelöscht.
                     this.OnClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClickedAndClearMesh));
                 }
             }
@@ -895,7 +895,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 if (!m_bExternUpdating)
                 {
 
-                    PsiDetailProperties psiDetailProps = _getPsiDetailProperties();
+                    PsiDetailProperties psiDetailProps = GetPsiDetailProperties();
                     PsiClimaticConditions climDlg = new PsiClimaticConditions(psiDetailProps);
                     if (climDlg.ShowDialog() == DialogResult.OK)
                     {
@@ -909,7 +909,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                         transferDataCalculation(false);
 
                         this.OnClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClick));
-                        UpdateDialogDataResult transferResult = transferData(true);   // Hier wird als Nebeneffekt das Mesh wieder gelöscht.
+                        UpdateDialogDataResult transferResult = UpdateDialogData(true);   // Hier wird als Nebeneffekt das Mesh wieder gelöscht.
                         this.OnClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClickedAndClearMesh));
                     }
                 }
@@ -926,7 +926,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 if (!m_bExternUpdating)
                 {
 
-                    PsiDetailProperties psiDetailProps = _getPsiDetailProperties();
+                    PsiDetailProperties psiDetailProps = GetPsiDetailProperties();
                     if (psiDetailProps == null)
                     {
                         return;
@@ -937,7 +937,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                     if (Math.Abs(mCalcMaxFiniteElementSize.Value - psiDetailProps.CalcMaxFiniteElementSize) > 0.0001)
                     {
                         this.OnClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClick));
-                        UpdateDialogDataResult transferResult = transferData(true);   // Hier wird als Nebeneffekt das Mesh wieder gelöscht.
+                        UpdateDialogDataResult transferResult = UpdateDialogData(true);   // Hier wird als Nebeneffekt das Mesh wieder gelöscht.
                         this.OnClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClickedAndClearMesh));
                     }
                 }
@@ -953,7 +953,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             {
                 // Temperature edits are written back without asking for confirmation and without a
                 // mesh-clear notification.
-                UpdateDialogDataResult transferResult = transferData(true);   
+                UpdateDialogDataResult transferResult = UpdateDialogData(true);   
             }
         }
 
@@ -973,7 +973,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             {
                 if (!_check_ChangeTemperature(ResourceHelper.GetString(ResourceHandler.IDR_CL_DLG_Default_QU_ChangeTemperature)))
                 {
-                    UpdateDialogDataResult transferResult = transferData(false);
+                    UpdateDialogDataResult transferResult = UpdateDialogData(false);
                     return dValue;
                 }
                 else

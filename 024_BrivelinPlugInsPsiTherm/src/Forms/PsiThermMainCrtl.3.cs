@@ -10,13 +10,13 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 		#region RsiPage
 		private void OnNERsiDxTools(object sender, System.EventArgs e)
 		{
-			if(!wz)
+			if(!m_bExternUpdating)
 			{
-				// When the function is locked, UpdateData(false) puts the stored values back into
+				// When the function is locked, UpdateDialogData(false) puts the stored values back into
 				// the controls, which discards what the user typed.
 				if(IsValueCalculation())
 				{
-					UpdateData(false);
+					UpdateDialogData(false);
 					return;
 				}
 
@@ -34,17 +34,17 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 				// automatically; otherwise the edit is ignored.
 				if( !detailProps.FRsiAutoTsi )
 				{
-					if(sender == abh)
+					if(sender == mCalcFRsiPosX)
 					{
-						(detailProps.FRsiPosX) = UpdateString((detailProps.FRsiPosX), abh, ref needToRecalc);
+						(detailProps.FRsiPosX) = UpdateString((detailProps.FRsiPosX), mCalcFRsiPosX, ref needToRecalc);
 					}
-					if(sender == abj)
+					if(sender == mCalcFRsiPosY)
 					{
-						(detailProps.FRsiPosY) = UpdateString((detailProps.FRsiPosY), abj, ref needToRecalc);
+						(detailProps.FRsiPosY) = UpdateString((detailProps.FRsiPosY), mCalcFRsiPosY, ref needToRecalc);
 					}
-					if(sender == abl)
+					if(sender == mCalcFRsiTsi)
 					{
-						(detailProps.FRsiTsi) = UpdateString((detailProps.FRsiTsi), abl, ref needToRecalc);
+						(detailProps.FRsiTsi) = UpdateString((detailProps.FRsiTsi), mCalcFRsiTsi, ref needToRecalc);
 					}
 				}
 
@@ -52,24 +52,24 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 				// flag.
 				if( !detailProps.FRsiAutoTiTe )
 				{
-					if(sender == abv)
+					if(sender == mCalcFRsiTe)
 					{
-						(detailProps.FRsiTe) = UpdateString((detailProps.FRsiTe), abv, ref needToRecalc);
+						(detailProps.FRsiTe) = UpdateString((detailProps.FRsiTe), mCalcFRsiTe, ref needToRecalc);
 					}
-					if(sender == abs)
+					if(sender == mCalcFRsiTi)
 					{
-						(detailProps.FRsiTi) = UpdateString((detailProps.FRsiTi), abs, ref needToRecalc);
+						(detailProps.FRsiTi) = UpdateString((detailProps.FRsiTi), mCalcFRsiTi, ref needToRecalc);
 					}
 				}
-				if(sender == acf)
+				if(sender == mFRsiMin)
 				{
-					(detailProps.FRsiMinValue) = UpdateString((detailProps.FRsiMinValue), acf, ref needToRecalc);
+					(detailProps.FRsiMinValue) = UpdateString((detailProps.FRsiMinValue), mFRsiMin, ref needToRecalc);
 				}
 				// Only a real change writes the dialog back and clears the mesh, so leaving an
 				// unchanged field keeps the current result.
 				if(needToRecalc)
 				{
-					Brivelin.CyGUI.Base.UpdateDialogDataResult unnamed1 = this.UpdateData(true);
+					Brivelin.CyGUI.Base.UpdateDialogDataResult unnamed1 = this.UpdateDialogData(true);
 					OnSubClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClickedAndClearMesh));
 				}
 			}
@@ -77,19 +77,19 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 	
 		private void OnRBRsiDxTools(object sender, System.EventArgs e)
 		{
-			if(!wz)
+			if(!m_bExternUpdating)
 			{
-				Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr0 = this.UpdateData(true);
+				Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr0 = this.UpdateDialogData(true);
 			}
 		}
 	
 		private void OnCBRsiCalcMethod(object sender, System.EventArgs e)
 		{
-			if(!wz)
+			if(!m_bExternUpdating)
 			{
 				if(IsValueCalculation())
 				{
-					Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr1 = this.UpdateData(false);
+					Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr1 = this.UpdateDialogData(false);
 					return;
 				}
 				Brivelin.PlugIns.PsiTherm.Elements.PsiDetailProperties detailProps;
@@ -102,10 +102,10 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
 				bool needToRecalc = false;
 
-				if(sender == abg)
+				if(sender == mCalcFRsiAutoTsi)
 				{
 					// The question is only asked when the checkbox differs from the stored flag.
-					if(detailProps.FRsiAutoTsi != abg.Checked)
+					if(detailProps.FRsiAutoTsi != mCalcFRsiAutoTsi.Checked)
 					{
 						needToRecalc = true;
 					}
@@ -115,18 +115,18 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 						// Declining restores the checkbox from the stored flag and keeps the mesh.
 						if(!needToRecalc)
 						{
-							UpdateData(false);
+							UpdateDialogData(false);
 							return;
 						}
 					}
 					// The flag is stored only after the user agreed, and the mesh is cleared
 					// because the results no longer fit.
-					detailProps.FRsiAutoTsi = abg.Checked;
+					detailProps.FRsiAutoTsi = mCalcFRsiAutoTsi.Checked;
 					OnSubClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClickedAndClearMesh));
 				}
-				if(sender == abw)
+				if(sender == mCalcFRsiAutoTiTe)
 				{
-					if(detailProps.FRsiAutoTiTe != abw.Checked)
+					if(detailProps.FRsiAutoTiTe != mCalcFRsiAutoTiTe.Checked)
 					{
 						needToRecalc = true;
 					}
@@ -135,16 +135,16 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 						needToRecalc = OnShowMsg(ResourceHelper.GetString("SurTemp_RecalcMsg"));
 						if(!needToRecalc)
 						{
-							Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr2 = this.UpdateData(false);
+							Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr2 = this.UpdateDialogData(false);
 							return;
 						}
 					}
-					detailProps.FRsiAutoTiTe = abw.Checked;
+					detailProps.FRsiAutoTiTe = mCalcFRsiAutoTiTe.Checked;
 					OnSubClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClickedAndClearMesh));
 				}
 				
 				// Refreshes the controls so they show the final stored state in every path.
-				Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr3 = this.UpdateData(false);
+				Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr3 = this.UpdateDialogData(false);
 			}
 		}
 	
@@ -153,7 +153,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
 		private void OnDrawIsoThermDistance(object sender, System.EventArgs e)
 		{
-			if(!wz)
+			if(!m_bExternUpdating)
 			{
 				Brivelin.PlugIns.PsiTherm.Elements.PsiDetailProperties detailProps;
 
@@ -163,11 +163,11 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 					return;
 				}
 
-				// Compare before UpdateData(true) copies the spinner into the properties;
+				// Compare before UpdateDialogData(true) copies the spinner into the properties;
 				// afterwards the two values would always match and the redraw would never fire.
-				bool needToExecute = Math.Abs(yi.Value - detailProps.DrawIsoStepDistance) > 0.00001 ;
+				bool needToExecute = Math.Abs(mDrawIsoStepDistance.Value - detailProps.DrawIsoStepDistance) > 0.00001 ;
             
-				Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr4 = this.UpdateData(true);
+				Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr4 = this.UpdateDialogData(true);
 				if( needToExecute )
 				{
 					OnSubClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClickedChangeIsoThermDistance));
@@ -177,7 +177,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
 		private void OnDrawIsoThermNumber(object sender, System.EventArgs e)
 		{
-			if(!wz)
+			if(!m_bExternUpdating)
 			{
 				Brivelin.PlugIns.PsiTherm.Elements.PsiDetailProperties detailProps;
 
@@ -189,9 +189,9 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
 				// Same order rule as for the distance: the old value must be read before
 				// UpdateData overwrites it.
-				bool needToExecute =  Math.Abs(aav.Value - detailProps.DrawHeatFlowIsoStepCount) > 0.00001;
+				bool needToExecute =  Math.Abs(mDrawHeatFlowIsotherms_DistanceIT.Value - detailProps.DrawHeatFlowIsoStepCount) > 0.00001;
 
-				Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr5 = this.UpdateData(true);
+				Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr5 = this.UpdateDialogData(true);
 				if( needToExecute )
 				{
 					OnSubClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClickedChangeIsoThermDistance));
@@ -201,13 +201,13 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
 		private void OnBtnUpdateData(object sender, System.EventArgs e)
 		{
-			if(!wz)
+			if(!m_bExternUpdating)
 			{
 				// eClick and eClicked bracket the data write so listeners can act both before and
 				// after the values change.
 				this.OnClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClick));
 				
-				Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr6 = this.UpdateData(true);
+				Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr6 = this.UpdateDialogData(true);
 
 				this.OnClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClicked));
 			}
@@ -215,7 +215,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
 		private void OnDrawIsoThermHeatArrows(object sender, System.EventArgs e)
 		{
-			if(!wz)
+			if(!m_bExternUpdating)
 			{
 				Brivelin.PlugIns.PsiTherm.Elements.PsiDetailProperties detailProps;
 
@@ -226,10 +226,10 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 				}
 
 				// Either a changed arrow length or a changed grid distance triggers one redraw.
-				bool needToExecute = (Math.Abs(acm.Value - (double)(detailProps.DrawHeatFlowArrowMaxLen)) > 0.00001) || 
-					(Math.Abs(aco.Value - (double)(detailProps.DrawHeatFlowArrowGridDist)) > 0.00001);
+				bool needToExecute = (Math.Abs(mDrawHeatFlowArrows_MaxLength.Value - (double)(detailProps.DrawHeatFlowArrowMaxLen)) > 0.00001) || 
+					(Math.Abs(mDrawHeatFlowArrows_GridDist.Value - (double)(detailProps.DrawHeatFlowArrowGridDist)) > 0.00001);
 
-				Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr7 = this.UpdateData(true);
+				Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr7 = this.UpdateDialogData(true);
 				if( needToExecute )
 				{
 					OnSubClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClickedChangeHeatFlowArrows));
@@ -239,7 +239,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
 		private void OnBtnCreateFEMFile(object sender, System.EventArgs e)
 		{
-			if(!wz)
+			if(!m_bExternUpdating)
 			{
 				OnSubClicked(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eCleckedCreateFEMFile));
 			}
@@ -305,7 +305,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
 		private void OnBtnPrintoutProtocol(object sender, System.EventArgs e)
 		{
-			if(!wz)
+			if(!m_bExternUpdating)
 			{
 				this.OnSubClicked(new PsiEventArgs(this, Brivelin.PlugIns.PsiTherm.Printout.PsiPrint.PRINTOUT_FUNCTION_PROTOCOL, ePsiEventArgsDescription.eClickedPrintOut));
 			}
@@ -347,14 +347,14 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
 		private void OnBtnPrintoutTemperatureCurves(object sender, System.EventArgs e)
 		{
-			// The level check comes before the wz test, so a locked user sees the message even
-			// while wz is set.
+			// The level check comes before the m_bExternUpdating test, so a locked user sees the message even
+			// while m_bExternUpdating is set.
 			if (IsVitrasAndValueCalculation())
 			{
 				return;
 			}
 
-			if(!wz)
+			if(!m_bExternUpdating)
 			{
 				this.OnSubClicked(new PsiEventArgs(this, "TemperatureCurves", ePsiEventArgsDescription.eClickedPrintOut));
 			}
@@ -367,7 +367,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 				return;
 			}
 
-			if(!wz)
+			if(!m_bExternUpdating)
 			{
 				this.OnSubClicked(new PsiEventArgs(this, "Report", ePsiEventArgsDescription.eClickedPrintOut));
 			}
@@ -382,7 +382,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 				return;
 			}
 
-			if(!wz)
+			if(!m_bExternUpdating)
 			{
 				this.OnSubClicked(new PsiEventArgs(this, "ProjectTop", ePsiEventArgsDescription.eClickedPrintOut));
 			}
@@ -390,7 +390,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 
 		private void OnShowCalculationProtocol(object sender, System.Windows.Forms.MouseEventArgs e)
 		{
-			if(!wz)
+			if(!m_bExternUpdating)
 			{
 				// Only a right click opens the protocol; other buttons are ignored.
 				if(e.Button == System.Windows.Forms.MouseButtons.Right)
@@ -475,14 +475,14 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 		#region Basic settings
 		private void OnEnterGeoLength(object sender, System.EventArgs e)
 		{
-			// xc marks that the length field had focus, so OnLeaveEdit warns only after a real
+			// m_bGeoLengthEntered marks that the length field had focus, so OnLeaveEdit warns only after a real
 			// edit of that field.
-			this.xc = true;
+			this.m_bGeoLengthEntered = true;
 		}
 
 		private void OnLeaveGeoLength(object sender, System.EventArgs e)
 		{
-			this.xc = false;
+			this.m_bGeoLengthEntered = false;
 		}
 
 		private void OnLeaveEdit(object sender, System.EventArgs e)
@@ -495,16 +495,16 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 			}
 
 			// The tolerance keeps tiny rounding differences from raising the warning.
-			if(Math.Abs(za.Value - (double)(detailProps.GeneLength)) > 0.0001 && xc)
+			if(Math.Abs(mTextGeneLength.Value - (double)(detailProps.GeneLength)) > 0.0001 && m_bGeoLengthEntered)
 			{
 				// The warning appears only for value calculations, and it never stops the edit.
 				if(detailProps.CalcType == Brivelin.PlugIns.PsiTherm.Elements.ePsiThermTypeOfCalculation.fValue)
 				{
-					System.Windows.Forms.DialogResult theDialogResult = System.Windows.Forms.MessageBox.Show(ResourceHelper.GetString("WERTrecalc"), this.yv.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
+					System.Windows.Forms.DialogResult theDialogResult = System.Windows.Forms.MessageBox.Show(ResourceHelper.GetString("WERTrecalc"), this.mGeneGroupBox.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
 				}
 			}
 			// Reset on every leave so the next unrelated leave does not warn.
-			this.xc = false;
+			this.m_bGeoLengthEntered = false;
 		}
 
 		private void OnBtnShowMesh(object sender, System.EventArgs e)
@@ -533,17 +533,17 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 				}
 
 				detailProps.CalcWithMultiTemp = false;
-				zk.Checked = false;
+				mCalculationIsotherm.Checked = false;
 
 				return;
 			}
 
-			Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr8 = this.UpdateData(true);
+			Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr8 = this.UpdateDialogData(true);
 		}
 
 		private void OnRBCalcMethods(object sender, System.EventArgs e)
 		{
-			Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr9 = this.UpdateData(true);
+			Brivelin.CyGUI.Base.UpdateDialogDataResult unnamedr9 = this.UpdateDialogData(true);
 		}
 
 		private void OnCBCalcMethods(object sender, System.Windows.Forms.MouseEventArgs e)
@@ -562,15 +562,15 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 			{
 				Brivelin.PlugIns.PsiTherm.Elements.PsiDetailElement theDetailElement = GetElement();
 
-				// acd stays visible when there is no detail element and is hidden before the debug
+				// mDebugMeshAndTemperature stays visible when there is no detail element and is hidden before the debug
 				// run starts.
 				if(theDetailElement == null)
 				{
-					acd.Visible = true;
+					mDebugMeshAndTemperature.Visible = true;
 					return;
 				}
 				
-				acd.Visible = false;
+				mDebugMeshAndTemperature.Visible = false;
 
 				PsiTherm.DebugAdditionalRun(sender, e);
 			}
@@ -599,9 +599,9 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 		{
 			if( disposing )
 			{
-				if (xd != null) 
+				if (components != null) 
 				{
-					xd.Dispose();
+					components.Dispose();
 				}
 			}
 			base.Dispose( disposing );

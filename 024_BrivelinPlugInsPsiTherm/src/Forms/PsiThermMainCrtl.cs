@@ -27,7 +27,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 		private int _selectedIndex = -1;
 		private object _dialogData;
 		private IView _view;
-		private bool _isUpdating;
+		private bool m_bExternUpdating;
 		private ModuleReplacementAssi.ReplacementList _moduleReplacements;
 		private bool _isLoaded;
 		private System.ComponentModel.IContainer components;
@@ -369,7 +369,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 		{
 			try
 			{
-				if (this._isUpdating == false)
+				if (this.m_bExternUpdating == false)
 				{
 					PsiDetailProperties props = this.GetPsiDetailProperties();
 					if (props == null)
@@ -465,9 +465,9 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 		{
 			try
 			{
-				// Handlers do nothing while _isUpdating is set, so that editor values set during a
+				// Handlers do nothing while m_bExternUpdating is set, so that editor values set during a
 				// load do not start another confirm and recalculate cycle.
-				if (this._isUpdating == false)
+				if (this.m_bExternUpdating == false)
 				{
 					PsiDetailProperties props = this.GetPsiDetailProperties();
 					if (props == null)
@@ -542,7 +542,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 		{
 			try
 			{
-				if (this._isUpdating == false)
+				if (this.m_bExternUpdating == false)
 				{
 					if (this.Confirm(ResourceHelper.GetString("DoYouReallyWantToAcceptChanges.CreateNoBackup")) == false)
 					{
