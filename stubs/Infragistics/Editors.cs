@@ -52,8 +52,13 @@ namespace Infragistics.Win.UltraWinEditors
         public DefaultableBoolean UseOsThemes { get; set; }
     }
 
+    /// <summary>The base of the text editor: a text box.</summary>
+    public class EditorButtonControlBase : TextBox
+    {
+    }
+
     /// <summary>A text box; its value is its text.</summary>
-    public class UltraTextEditor : TextBox, System.ComponentModel.ISupportInitialize
+    public class UltraTextEditor : EditorButtonControlBase, System.ComponentModel.ISupportInitialize
     {
         public UltraTextEditor() { ButtonsRight = new EditorButtonsCollection(this); }
         public ScrollBars Scrollbars { get { return ScrollBars; } set { ScrollBars = value; } }

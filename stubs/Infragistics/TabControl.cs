@@ -10,12 +10,12 @@ namespace Infragistics.Win.UltraWinTabs
     public enum TabCloseButtonAlignment { Left, Right }
     public enum TabLayoutStyle { SingleRowAutoSize, SingleRowFixed, SingleRowSizeToFit, MultiRowAutoSize, ScrollingWithAllTabsWithinBounds }
     public enum ScrollArrowStyle { Default, Standard, VisualStudio, Button }
-    [System.Flags] public enum ScrollButtonTypes { None = 0, NextItem = 1, PreviousItem = 2, NextPage = 4, PreviousPage = 8, ScrollLeftButton = PreviousItem, ScrollRightButton = NextItem, First = 16, Last = 32 }
+    [System.Flags] public enum ScrollButtonTypes { None = 0, NextItem = 1, PreviousItem = 2, NextPage = 4, PreviousPage = 8, ScrollLeftButton = PreviousItem, ScrollRightButton = NextItem, First = 16, Last = 32, NextPagePreviousPage = NextPage | PreviousPage, FirstLast = First | Last, Thumb = 64 }
 }
 
 namespace Infragistics.Win.UltraWinTabControl
 {
-    public enum ViewStyle { Default, Standard, Office2003, Office2007, VisualStudio2005, VisualStudio2008, VisualStudio2012 }
+    public enum ViewStyle { Default, Standard, Office2003, Office2007, VisualStudio2005, VisualStudio2008, VisualStudio2012, VisualStudio }
     public enum UltraTabControlStyle { Default, Flat, PropertyPage, VisualStudio2005, Wizard, Office2007Ribbon, VisualStudio, JustIcons, VisioOffice2003 }
 
     public class Margins

@@ -427,7 +427,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 		/// Lets the user pick a module file for the given calc type and loads it into the active
 		/// view. An empty folder path or a missing IO register ends the method without changes.
 		/// </summary>
-		private void SelectModuleFile(ePsiThermModuleCalcType ePsiThermCalcType)
+		internal void SelectModuleFile(ePsiThermModuleCalcType ePsiThermCalcType)
 		{
 			try
 			{
