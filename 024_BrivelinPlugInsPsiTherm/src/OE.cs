@@ -14,7 +14,7 @@ logoInfo = new YE();
 licenceCompanyKey = TF.L(31352);
 licenceCompany = "";
 this.ge = mainControl;
-gf = mainControl.adh;
+gf = mainControl.listLabel;
 // The culture name is matched by substring, and German is tested before Polish. Any other culture
 // falls back to English.
 string currentName = System.Windows.Forms.Application.CurrentCulture.Name;
@@ -109,7 +109,7 @@ else
 {
 gf.Variables.Add(TF.L(30781), plannerAddress.OfficeLine);
 }
-gf.Variables.Add(TF.L(30826), PsiTherm.L.region);
+gf.Variables.Add(TF.L(30826), PsiTherm.Boundary4108Table.region);
 gf.Variables.Add(TF.L(30863), logoInfo.L);
 gf.Variables.Add(TF.L(30934), logoInfo.M);
 gf.Variables.Add(TF.L(30989), logoInfo.P);
@@ -130,7 +130,7 @@ DialogResult dialogResult = MessageBox.Show(ResourceHelper.GetString(TF.L(13767)
 /// Lets the caller pick a template for a given calculation type without permanently changing the
 /// detail's type settings. Returns false when props is null or the dialog throws.
 /// </summary>
-public static bool L(ePsiThermTypeOfCalculation calcType, bool calcWithMultiTemp, PsiDetailProperties props)
+public static bool ChoseOtherTemplate(ePsiThermTypeOfCalculation calcType, bool calcWithMultiTemp, PsiDetailProperties props)
 {
 if (props == null)
 {
@@ -160,7 +160,7 @@ finally
 
 }public static bool L(PsiDetailProperties props){try{
 CyOpenFileDialog openFileDialog = new CyOpenFileDialog(CyFileType.ReportTemplate);
-openFileDialog.InitialFile = M(props);
+openFileDialog.InitialFile = GetFilenameToPrintForPage3(props);
 if (openFileDialog.ShowDialog() == DialogResult.OK)
 {
 // An fValue template is the same whether or not multi-temperature is used. Other calculation types
@@ -259,7 +259,7 @@ return directory;
 /// with the culture template directory. For a calculation type not listed, both names stay empty
 /// and the result is just the directory.
 /// </summary>
-internal static string M(PsiDetailProperties props){string defaultFilename = "";string templateFilename = "";ePsiThermTypeOfCalculation calcType = props.CalcType;switch (calcType){case ePsiThermTypeOfCalculation.psiValue:
+internal static string GetFilenameToPrintForPage3(PsiDetailProperties props){string defaultFilename = "";string templateFilename = "";ePsiThermTypeOfCalculation calcType = props.CalcType;switch (calcType){case ePsiThermTypeOfCalculation.psiValue:
 if (!props.CalcWithMultiTemp)
 {
 if (props.PrintTemplateFilenamePsi == null || props.PrintTemplateFilenamePsi.Length < 1)
@@ -301,7 +301,7 @@ return templateFilename;
 private string GetTemplateFilename()
 {
 // This assumes a detail element exists in the current view.
-string templateFilename = M(PsiDetailElement.Find(ge.TheViewRef.ViewMap.ViewFoil.BaseObjectList).PsiProps);
+string templateFilename = GetFilenameToPrintForPage3(PsiDetailElement.Find(ge.TheViewRef.ViewMap.ViewFoil.BaseObjectList).PsiProps);
 if (!File.Exists(templateFilename))
 {
 DialogResult dialogResult = MessageBox.Show(ResourceHelper.GetString(TF.L(23044)) + templateFilename + TF.L(1) + ResourceHelper.GetString(TF.L(19082)));
@@ -709,7 +709,7 @@ foreach (BaseObject candidate in viewMap.ViewFoil.BaseObjectList)
 ISuperElement superElement = (candidate as ISuperElement);
 if ((superElement!=null))
 {
-SuperElementPoly.YL(superElement, renderer.ViewMan);
+SuperElementPoly.InsertMaterialIndexText(superElement, renderer.ViewMan);
 // This change is made on each super element's own properties, so the PsiProps restore further down
 // does not cover it.
 superElement.SuperProps.MaterialIndex = -1;

@@ -862,7 +862,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				// The returned registry id is kept for later IO calls on this file type.
 				m_iOIdModuleSymbol = IOManager.IORegistry.Add(ioRegisterModule);
 
-				PlugInMenuEntry plugInMenuEntry2 = new PlugInMenuEntry(this, ResourceHelper.GetString(C3D.CS.CH(6390)), MenuCategories.Project, SubMenuCategories.PsiThermUserdefSectionLibrary, new MenuEntryEventHandler(this.L));
+				PlugInMenuEntry plugInMenuEntry2 = new PlugInMenuEntry(this, ResourceHelper.GetString(C3D.CS.CH(6390)), MenuCategories.Project, SubMenuCategories.PsiThermUserdefSectionLibrary, new MenuEntryEventHandler(this.plugInMenuEntrySectionLibrary_Click));
 				this.plugInHost.MenuAddEntry(plugInMenuEntry2);
 				PlugInMenuEntry plugInMenuEntry3 = new PlugInMenuEntry(this, ResourceHelper.GetString(C3D.CS.CH(6435)), MenuCategories.New, SubMenuCategories.New2, new MenuEntryEventHandler(this.plugInMenuEntryMirrored_Click));
 				this.plugInHost.MenuAddEntry(plugInMenuEntry3);

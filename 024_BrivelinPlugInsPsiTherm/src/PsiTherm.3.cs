@@ -477,7 +477,7 @@ namespace Brivelin.PlugIns.PsiTherm
     {
       try
       {
-        PsiTherm.L(bh, TF.L(6582));
+        Help.ShowHelp(bh, TF.L(6582));
       }
       catch(Exception ex)
       {
@@ -503,7 +503,7 @@ namespace Brivelin.PlugIns.PsiTherm
     {
       try
       {
-        return bh.aqi();
+        return bh.GetElement();
       }
       catch
       {
@@ -518,7 +518,7 @@ namespace Brivelin.PlugIns.PsiTherm
     internal static void L(object sender, EventArgs e)
     {
       if(bh == null) return;
-      PsiDetailElement detail = bh.aqi();
+      PsiDetailElement detail = bh.GetElement();
       // Nothing is saved when there is no control, no detail or no property set.
       if(detail == null || detail.PsiProps == null) return;
       try
@@ -553,7 +553,7 @@ namespace Brivelin.PlugIns.PsiTherm
       {
         props.GenePosNum = dialog.PositionNumber;
         props.GenePosName1 = dialog.Description;
-        bh.aqf(false);
+        bh.UpdateDialogData(false);
       }
     }
 
@@ -565,7 +565,7 @@ namespace Brivelin.PlugIns.PsiTherm
     {
       try
       {
-        PsiDetailElement detail = bh.aqi();
+        PsiDetailElement detail = bh.GetElement();
         if(detail.PsiProps.Modus == ePsiThermModus.psiTherm_Module)
         {
           switch(detail.PsiProps.Modus)
@@ -623,7 +623,7 @@ namespace Brivelin.PlugIns.PsiTherm
     {
       try
       {
-        PsiDetailElement detail = bh.aqi();
+        PsiDetailElement detail = bh.GetElement();
         switch(detail.PsiProps.Modus)
         {
           #region PsiTherm + PsiMod
@@ -779,8 +779,8 @@ namespace Brivelin.PlugIns.PsiTherm
         try
         {
           Thread.CurrentThread.CurrentCulture = new CultureInfo(TF.L(6801), false);
-          KE exporter = new KE(document);
-          exporter.L(fileName);
+          global::PsiMain.Printout.WriteXmlOutput exporter = new global::PsiMain.Printout.WriteXmlOutput(document);
+          exporter.TransferToXmlFile(fileName);
           return true;
         }
         finally

@@ -138,7 +138,7 @@ namespace Brivelin.PlugIns.PsiTherm
                                 }
                                 // In multi-temperature mode the dialog runs the calculation
                                 // itself. YL is not called on this path.
-                                MultiTempCrtlDlg dlg = new MultiTempCrtlDlg(detail, iv);
+                                FormModL2L dlg = new FormModL2L(detail, iv);
 
                                 if (dlg.ShowDialog() != DialogResult.OK)
                                     break;
@@ -153,7 +153,7 @@ namespace Brivelin.PlugIns.PsiTherm
                                 break;
                             }
 
-                            SoleCalcWallCrtlDlg soleCtrl = new SoleCalcWallCrtlDlg(detail, iv);
+                            ObjectsProperties.PsiThermDialog soleCtrl = new ObjectsProperties.PsiThermDialog(detail, iv);
 
                             // The dialog result is ignored. The display elements below are created
                             // either way.
@@ -267,7 +267,7 @@ namespace Brivelin.PlugIns.PsiTherm
                     PsiDetailElement.UpdateDrawing(Application.ActiveView, detail.PsiProps);
                 else
                 {
-                    detail.PsiProps.SetDrawingElementsModus((int)ePsiThermElementsModus.ModusFEMElements);
+                    detail.PsiProps.SetDrawingElementsModus((int)ePsiThermDrawElementModus.FEM_Mesh);
                     detail.PsiProps.DrawFEMElements = true;
                     detail.PsiProps.DrawBoundary = false;
                     detail.PsiProps.DrawUValueSectionElements = false;

@@ -242,7 +242,7 @@ namespace Brivelin.PlugIns.PsiTherm
 					{
 						if (activeView.Document!=null)
 						{
-							Tool newTool = new ToolHeatSourceArrow(	activeView.Document,activeView.ActiveFoil,
+							Tool newTool = new ToolHeatSource(	activeView.Document,activeView.ActiveFoil,
 								ResourceHelper.GetString(A.TF.L(9393)));
 							activeView.Document.ToolStack.Push(newTool,true);
 						}
@@ -589,7 +589,7 @@ namespace Brivelin.PlugIns.PsiTherm
 
 		public void ActivateCatalogPage()
 		{
-			activateCatalogPage();
+			CyCore.Application.MDIParent.ShowCatalogPage();
 		}
 
 		/// <summary>
@@ -600,10 +600,10 @@ namespace Brivelin.PlugIns.PsiTherm
 		{
 
 			bool retVal;
-			retVal = example_calculate(activeView,false,showResults);
+			retVal = Calculate(activeView,false,showResults);
 			if(retVal)
 			{
-				activateCatalogPage();
+				CyCore.Application.MDIParent.ShowCatalogPage();
 			}
 			return retVal;
 		}
@@ -663,7 +663,7 @@ namespace Brivelin.PlugIns.PsiTherm
 			if(bHasGeometry)//detail
 			{
 				string detailName = ResourceHelper.GetString(A.TF.L(7265));
-				IView newView = button_createNewDetailFromSuperElem(v,detailName,false);
+				IView newView = CopyView(v,detailName,false);
 				ViewManGraphics vm = newView.ViewMap.ViewMan as ViewManGraphics;
 				if(vm!=null)
 				{

@@ -2,7 +2,9 @@ using System;
 using System.IO;
 
 using Brivelin.CyCore;
+using Brivelin.CyCore.Tools;
 using Brivelin.PrilaZo;
+using Brivelin.PlugIns.PsiTherm.Elements;
 
 namespace Brivelin.PlugIns.PsiTherm
 {
@@ -51,9 +53,17 @@ namespace Brivelin.PlugIns.PsiTherm
             CreatePsiThermView(activeView, 20);
         }
 
+        /// <summary>Opens the module library (the module files' folder) through the main control.</summary>
+        private void plugInMenuEntrySectionLibrary_Click(IView activeView)
+        {
+            if (bh == null)
+                P();
+            bh.SelectModuleFile(ePsiThermModuleCalcType.reference);
+        }
+
         private void plugInMenuEntrySectionLibrary_Click(IView activeView, Guid parentToolID)
         {
-            L(activeView);
+            plugInMenuEntrySectionLibrary_Click(activeView);
         }
 
         private static void toolDrawUValueSectionRect2D_Click(IView activeView, Guid parentToolID)

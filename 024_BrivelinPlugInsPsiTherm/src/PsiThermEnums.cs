@@ -103,3 +103,12 @@ namespace Brivelin.PlugIns.PsiTherm
     internal const int Show = 0;
   }
 }
+
+namespace Brivelin.PlugIns.PsiTherm
+{
+  /// <summary>The licensed features of the plug-in (PsiTherm.LicensedFeatures): one bit each.</summary>
+  public enum eLicenseFeature : ulong
+  {
+    feature1 = 1,
+  }
+}

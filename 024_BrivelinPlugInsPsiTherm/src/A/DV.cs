@@ -13,6 +13,7 @@ using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 using Brivelin.PlugIns.PsiTherm.L2DMatrix;
 
 using A;
+using ResourceHelper = Brivelin.PlugIns.PsiTherm.ResourceHelper;
 
 namespace A
 {

@@ -555,7 +555,7 @@ namespace A
 
         private void SetCursor()
 		{
-			cursor = new UValueSectionCursor(this, CursorStandard.CursorType.MeasureRuler);
+			cursor = new CursorUValue(this, CursorStandard.CursorType.MeasureRuler);
 		}
 
 		private void InsertElement()

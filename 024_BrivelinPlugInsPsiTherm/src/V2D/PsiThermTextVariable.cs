@@ -50,7 +50,7 @@ namespace Brivelin.PlugIns.PsiTherm.V2D
             var coreTextVarArgs = args as CoreTextVariableArgs;
             if (coreTextVarArgs != null)
             {
-                CyCoreDocument doc = coreTextVarArgs.Document;
+                Document doc = coreTextVarArgs.Document;
 
                 if (doc != null)
                 {
