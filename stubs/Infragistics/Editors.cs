@@ -256,6 +256,7 @@ namespace Infragistics.Win.UltraWinEditors
         public int Count { get { return items.Count; } }
         public ValueListItem this[int index] { get { return (ValueListItem)items[index]; } }
         public void Add(ValueListItem item) { items.Add(item); }
+        public ValueListItem Add(object dataValue) { var item = new ValueListItem(dataValue, Convert.ToString(dataValue)); items.Add(item); return item; }
         public void AddRange(ValueListItem[] range) { items.AddRange(range); }
         public void Clear() { items.Clear(); }
         public System.Collections.IEnumerator GetEnumerator() { return items.GetEnumerator(); }

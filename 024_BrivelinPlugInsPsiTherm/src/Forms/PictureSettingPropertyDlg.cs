@@ -261,7 +261,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 {
                     lstTypeAssi.Add(setting.BitmapType);
 
-                    cbSelectedType.Items.Add(setting.GetBitmapTypeName());
+                    cbSelectedType.Items.Add(setting.BitmapType.ToString());
                 }
 
             }
