@@ -404,6 +404,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 this.transferDataDrawing(output);
                 this.transferDataFogi(output);
                 this.transferDataOther(output);
+                this.ExchangeModuleData(output);
 
                 RememberInputData(output);
 
