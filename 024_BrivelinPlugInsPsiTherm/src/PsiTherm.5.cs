@@ -108,7 +108,7 @@ namespace Brivelin.PlugIns.PsiTherm
                 if (isGenerator)
                 {
                     detail.PsiProps.CalcWithFemCalculation = false;
-                    detail.YL(iv, isBHKW);
+                    detail.ExternCalc(iv, isBHKW);
                 }
                 else
                 {
@@ -125,7 +125,7 @@ namespace Brivelin.PlugIns.PsiTherm
 
                             if (!detail.PsiProps.CalcWithMultiTemp)
                             {
-                                detail.YL(iv, isBHKW);
+                                detail.ExternCalc(iv, isBHKW);
                             }
                             else
                             {
@@ -160,7 +160,7 @@ namespace Brivelin.PlugIns.PsiTherm
                             if (soleCtrl.ShowDialog() != DialogResult.OK) {}
                             break;
                         case ePsiThermTypeOfCalculation.fValue:
-                            detail.YL(iv, isBHKW);
+                            detail.ExternCalc(iv, isBHKW);
                             break;
 
                         default:
@@ -258,7 +258,7 @@ namespace Brivelin.PlugIns.PsiTherm
                 #region Temp-Label
                 // Temperature labels are refreshed on the detail's foil after the display elements
                 // exist.
-                TemperatureLabel.YL(detail.Document, detail.Foil.BaseObjectList);
+                TemperatureLabel.OwnTextLabelValues(detail.Document, detail.Foil.BaseObjectList);
                 #endregion // Temp-Label
 
                 // The generator path switches the drawing to FEM elements only and hides the
@@ -353,9 +353,9 @@ namespace Brivelin.PlugIns.PsiTherm
 
 								// IL runs before aqx, then the drawing is refreshed to show the
 								// new state.
-								pde.IL();
+								pde.EraseCalculationResults();
 
-                                pde.aqx(pive);
+                                pde.PrepareMesh(pive);
 
 								// Darstellung neu
 								PsiDetailElement.UpdateDrawing(pive, pdp);
@@ -466,7 +466,7 @@ namespace Brivelin.PlugIns.PsiTherm
                                 PsiDetailElement detail = PsiDetailElement.Find(pmc.TheViewRef.ViewMap.ViewFoil.BaseObjectList);
                                 if (detail != null)
                                 {
-                                    detail.NL();
+                                    detail.CalcIsotherms();
 
                                     // Darstellung neu
                                     PsiDetailElement.UpdateDrawing(pmc.TheViewRef, detail.PsiProps);
@@ -490,7 +490,7 @@ namespace Brivelin.PlugIns.PsiTherm
 
 								if (detail != null)
 								{
-									detail.OL();
+									detail.CalcHeatFlowVectors();
                                     PsiDetailElement.UpdateDrawing(pmc.TheViewRef, detail.PsiProps);
 								}
 							}
