@@ -215,13 +215,13 @@ namespace Brivelin.PlugIns.PsiTherm
 				foreach (BoundaryElement boundaryElement in mDBData.BoundaryElementList)
 				{
 					boundaryElement.TempColor = Color.Empty;
-					((BaseObject)boundaryElement).Deselect(mDBData.PsiDetailElement.ViewMap.ViewMan);
+					((BaseObject)boundaryElement).Deselect(mDBData.PsiDetailElement.ParentView.ViewMap.ViewMan);
 				}
 
 				foreach (UValueSectionElement ValidEle in mDBData.UValueSectionElementList)
 				{
 					ValidEle.TempColor = Color.Empty;
-					((BaseObject)ValidEle).Deselect(mDBData.PsiDetailElement.ViewMap.ViewMan);
+					((BaseObject)ValidEle).Deselect(mDBData.PsiDetailElement.ParentView.ViewMap.ViewMan);
 				}
 			}
 			catch 

@@ -380,7 +380,7 @@ namespace Brivelin.PlugIns.PsiTherm
               disposable.Dispose();
           }
           // Runs only after all copies are in the document.
-          detail.RefreshBGInfo(viewMap.View);
+          detail.CalcBoundContour(viewMap.View);
         }
 
         if (viewMansDisabled)

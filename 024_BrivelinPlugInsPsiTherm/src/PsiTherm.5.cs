@@ -378,11 +378,11 @@ namespace Brivelin.PlugIns.PsiTherm
 								PsiDetailElement detail = PsiDetailElement.Find(ptmc.TheViewRef.ViewMap.ViewFoil.BaseObjectList);
 
 								// UV-Wert
-								if (detail.Mesh is UValueSectionFvmCalc)
+								if (detail.Mesh is A.ConductionTask)
 								{
 									IFvmHeat2D cond = detail.FvmHeat2D;
 									if (cond == null)
-										cond = detail.aqr();
+										cond = detail.CreateFvmHeat2D();
 
 									if (cond != null)
 									{
@@ -405,7 +405,7 @@ namespace Brivelin.PlugIns.PsiTherm
 									// Psi
 									HeatConduction2D cond = detail.FemHeat2D;
 									if (cond == null)
-										cond = detail.aqs();
+										cond = detail.CreateHeatConduction2D();
 
 									if (cond != null)
 									{

@@ -655,7 +655,7 @@ namespace Brivelin.PlugIns.PsiTherm
 			{
 				BaseObjectCollList list = new BaseObjectCollList();
 				BaseObjectCollList lineList = new BaseObjectCollList();
-				PsiDetailElement.GetBoundaryListAndLineCollList(((BGroup)((BaseObject)detailElement).Foil).BaseObjectList,
+				PsiDetailElement.SplitObjects(((BGroup)((BaseObject)detailElement).Foil).BaseObjectList,
 					list,lineList);
 				// Either boundary polygons or plain lines count as existing geometry.
 				bHasGeometry  = ((list.Count>0)||(lineList.Count>0));
