@@ -204,5 +204,47 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         {
             return true;
         }
+
+        /// <summary>
+        /// Drops every reference the detail holds: a clone keeps its source's, and the view copy
+        /// links the copied detail anew to the copied zones and boundaries.
+        /// </summary>
+        internal void RemoveAllReferences()
+        {
+            if (this.Document == null)
+            {
+                return;
+            }
+            foreach (Guid guid in new GuidCollList(this.ReferencedGuids))
+            {
+                BaseObject obj = this.Document.FindBaseObjectByGuid(guid) as BaseObject;
+                if (obj != null)
+                {
+                    this.RemoveReferenceTo(obj);
+                }
+            }
+        }
+
+        /// <summary>
+        /// The FEM solver of the detail's mesh made anew for its calculation type (as ExternCalc
+        /// makes it; CreateFvmHeat2D is its grid twin), kept as FemHeat2D; null without a mesh.
+        /// </summary>
+        internal DraraLio.HeatConduction2D CreateHeatConduction2D()
+        {
+            if (this.Mesh == null)
+            {
+                return null;
+            }
+            switch (PsiProps.CalcType)
+            {
+                case ePsiThermTypeOfCalculation.psiValue:
+                    this.FemHeat2D = this.Mesh.CreateHeatConduction(A.FE.L);
+                    break;
+                case ePsiThermTypeOfCalculation.fValue:
+                    this.FemHeat2D = this.Mesh.CreateHeatConduction(A.FE.M);
+                    break;
+            }
+            return this.FemHeat2D;
+        }
     }
 }

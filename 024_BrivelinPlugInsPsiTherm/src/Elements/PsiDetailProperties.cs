@@ -482,7 +482,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 				// The solver type is set to Skyline only when the refine count key is missing and
 				// the plug-in version is at least 3. The CalcSolveType read below runs afterwards,
 				// so a stored solver type always wins over this fallback.
-				if ( PsiTherm.Version >= 3)
+				if ( PsiTherm.ag >= 3)
 				{
 					this.solveType = SolverType.Skyline;
 				}

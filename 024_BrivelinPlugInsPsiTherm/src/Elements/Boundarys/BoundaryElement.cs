@@ -1182,5 +1182,15 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
                 return null;
             }
         }
+
+        /// <summary>
+        /// Whether the detail is calculated with the insulation fine mesh model, under which the
+        /// boundary display drops its heat flow (in no file; written from the boundary display
+        /// dialog's calls). This version has no such model: false, and so no message to show.
+        /// </summary>
+        public static bool IsInsulationFineMeshModel(bool showMessage)
+        {
+            return false;
+        }
     }
 }

@@ -135,7 +135,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
 					//handle real values
 					this.m_PsiThermMainCtrl.SetPsiDetailPropertiesReference(ps, null);
 
-					this.m_PsiThermMainCtrl.transferData(updateDialogData);
+					this.m_PsiThermMainCtrl.UpdateDialogData(updateDialogData);
 				}
 
 				// Reset at the end of both branches. An exception skips this line, so the flag
