@@ -150,7 +150,7 @@ namespace Brivelin.PlugIns.PsiTherm
                     // Whether the module page opens in module mode depends on the active detail,
                     // not on the sender. With no active detail the page is built as if no module
                     // element were open.
-                    PsiDetailElement moduleParentElement = bh.aqi();
+                    PsiDetailElement moduleParentElement = bh.GetElement();
                     bool IsOpenMoudleElement = (moduleParentElement != null) ? moduleParentElement.PsiProps.Modus == ePsiThermModus.psiTherm_Module : false;
 
                     PsiModuleProperties MyProps = sender as PsiModuleProperties;
@@ -305,7 +305,7 @@ namespace Brivelin.PlugIns.PsiTherm
                         // Wiederherstellung der Volume in Elemente
 
 
-                        PsiTherm_LoadViewData(e.View.ViewName, e.View, e.View.ViewMap as ViewMapGeo,
+                        CreatePsiDetail(e.View.ViewName, e.View, e.View.ViewMap as ViewMapGeo,
                                         e.View.ViewMap.ViewMan as ViewManGraphics, e.View.ViewMap.ViewFoil as BView2D,
                                         true);
 
@@ -466,7 +466,7 @@ namespace Brivelin.PlugIns.PsiTherm
         {
             try
             {
-                PsiDetailElement MyActivePsiDetail = bh.aqi();
+                PsiDetailElement MyActivePsiDetail = bh.GetElement();
 
                 ePsiThermModus MyModus = MyActivePsiDetail.PsiProps.Modus;
 
@@ -675,6 +675,28 @@ namespace Brivelin.PlugIns.PsiTherm
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }
+        }
+
+        /// <summary>
+        /// Switches the plug-in's category tools on or off (the module tools, as a view change
+        /// does); the view and the last flag are not read.
+        /// </summary>
+        void SuperTools_SetCategoryTools(IView aView, bool enable, bool update)
+        {
+            L(enable);
+        }
+
+        /// <summary>
+        /// The plug-in tools are added to the main toolbar again with the next detail view.
+        /// </summary>
+        void SuperTools_ResetCategory()
+        {
+            bk = false;
+        }
+
+        void SuperTools_OnEndCategoryRemove(IView aView)
+        {
+            SuperTools_SetCategoryTools(aView, false, true);
         }
 
         void MyPsiTherm_ToolbarCategoryEnd(IView aView, System.Guid CategoryKey)
