@@ -1,9 +1,7 @@
+// stand-in: the printout command names of another version, in no file; each member is its own name.
 namespace Brivelin.PlugIns.PsiTherm.Printout
 {
-	/// <summary>
-	/// Stand-in for a name table of another version that no file holds: the printout function the
-	/// main control sends for the protocol, its own name (the other printouts are sent as plain names).
-	/// </summary>
+	/// <summary>Stand-in name table: each member its own name (the button key the printout compares).</summary>
 	internal static class PsiPrint
 	{
 		internal const string PRINTOUT_FUNCTION_PROTOCOL = "PRINTOUT_FUNCTION_PROTOCOL";
