@@ -76,7 +76,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 				this.mDebugMeshAndTemperature = Make(new UltraButton(), "mDebugMeshAndTemperature"));
 			this.mDlgCalcTypePsiF.ValueChanged += this.mDlgCalcTypePsiF_CheckChanged;
 			this.mCalculationIsotherm.CheckedChanged += this.mCalcIsotherms_CheckedChanged;
-			this.mDlgCalcTypePsiDelta.ValueChanged += this.mDialogViewControl_Click;
+			this.mDlgCalcTypePsiDelta.ValueChanged += this.mCalcTemperatureInside_ValueChanged;
 			this.mDlgCalcTypePsiDeltaTemValue.ValueChanged += this.mCalcTemperatureInside_ValueChanged;
 			this.mBtnClimaticConditions.Click += this.mBtnClimaticConditions_Click;
 			this.mCalcUnsteady.CheckedChanged += this.mCalcUnsteady_CheckedChanged;
