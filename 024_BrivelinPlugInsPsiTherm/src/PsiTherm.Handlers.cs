@@ -9,17 +9,18 @@ using Brivelin.PlugIns.PsiTherm.Elements;
 namespace Brivelin.PlugIns.PsiTherm
 {
     /// <summary>
-    /// The members Initialize (PsiTherm.2) names that no other part holds: its start step, the check
+    /// The members Initialize (PsiTherm.2) names that no other part holds: its start step (the licence data read), the check
     /// of the boundary table's path, and the tool and menu handlers, each passed on to the part that
     /// does the job (the detail from the active drawing, a new detail view, the section library, the
     /// U-value section tool, the detail's drawing options panel for the render tools).
     /// </summary>
     public partial class PsiTherm
     {
-        /// <summary>Sets the host's toolbars for the plug-in's drawings.</summary>
+        /// <summary>Reads the plug-in's licence data once at the start (the check the licence
+        /// properties otherwise run on their first read).</summary>
         private void Init()
         {
-            M();
+            L();
         }
 
         /// <summary>Logs the path of the boundary table Boundary4108Table.LoadFromXML opens.</summary>
