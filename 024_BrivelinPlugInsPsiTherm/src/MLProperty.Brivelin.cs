@@ -136,7 +136,7 @@ namespace Brivelin.PlugIns.PsiTherm
                     matrix.ClearHeatFlows();
                     mDBData.PsiDetailElement.PsiProps.RoomMatrix = matrix;
                     mRoomPairControl.UpdateDialogData(false);
-                    mRoomPairControl.CalcRoomPairs();
+                    mRoomPairControl.updateRoomPairData();
                 }
             }
             mBtnNext.Visible = !(mSelectedTabIndex == 3);
@@ -157,7 +157,7 @@ namespace Brivelin.PlugIns.PsiTherm
         private void HandleRoomMatrixLayout(object sender, LayoutEventArgs e)
         {
             mRoomPairControl.UpdateDialogData(false);
-            mRoomPairControl.CalcRoomPairs();
+            mRoomPairControl.updateRoomPairData();
         }
 
         private void HandlePsiCalcLayout(object sender, LayoutEventArgs e)

@@ -54,17 +54,24 @@ namespace Brivelin.PlugIns.PsiTherm
 		{
 			// Bitmaps come from the assembly's manifest resources relative to the PsiTherm type,
 			// with the name appended to a fixed prefix, so callers pass only the trailing part of
-			// the resource name.
-			return new Bitmap(typeof(PsiTherm), A.TF.L(11831) + name);
+			// the resource name. A picture the sources do not hold gives a blank placeholder.
+			try
+			{
+				return new Bitmap(typeof(PsiTherm), A.TF.L(11831) + name);
+			}
+			catch
+			{
+				return new Bitmap(16, 16);
+			}
 		}
 		public static Bitmap LoadBitmap(string name, int size)
 		{
 			// The inner bitmap is only the source for scaling to a size by size square.
-			return new Bitmap(new Bitmap(typeof(PsiTherm), A.TF.L(11831) + name), size, size);
+			return new Bitmap(LoadBitmap(name), size, size);
 		}
 		public static Bitmap LoadBitmap(string name, int sizeX, int sizeY)
 		{
-			return new Bitmap(new Bitmap(typeof(PsiTherm), A.TF.L(11831) + name), sizeX, sizeY);
+			return new Bitmap(LoadBitmap(name), sizeX, sizeY);
 		}
 		/// <summary>
 		/// Never returns null: a missing resource or any lookup failure yields the key itself, so
