@@ -109,7 +109,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                                 newRow.Cells[i + 1].Style.ForeColor = Color.Red;
                             }
 
-                            newRow.Cells[i + 1].Value = string.Format("{0:####F4}", roomData.HeatFlowList[i]);
+                            newRow.Cells[i + 1].Value = string.Format("{0:F4}", roomData.HeatFlowList[i]);
                             newRow.Cells[i + 1].ReadOnly = true;
                         }
                     }
@@ -333,6 +333,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                 // Es wird direkt berechnet
                 psiView.PsiDetailElement.PsiProps.CalcWithFemCalculation = true;
                 psiView.PsiDetailElement.ExternCalc(psiView.View, false);
+                psiView.PsiDetailElement.PsiProps.RoomMatrix.CalcHeatFlows(psiView.PsiDetailElement.Mesh);
                 CalcL2DMatrixCrtl.InitDataGridView(psiView, this, m_DataGridView, m_RoomColumn);
                 SetAvailability();
             }

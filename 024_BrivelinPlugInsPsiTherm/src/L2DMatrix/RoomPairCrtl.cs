@@ -133,7 +133,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                             {
                                 Value = TF.L(12672)
                             };
-                            row.Cells[1 + j] = cell2;
+                            SetCell(row, 1 + j, cell2);
                             row.Cells[1 + j].ReadOnly = true;
                         }
                         else
@@ -162,11 +162,26 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                             {
                                 Value = TF.L(12672)
                             };
-                            row2.Cells[k] = cell3;
+                            SetCell(row2, k, cell3);
                             row2.Cells[k].ReadOnly = true;
                         }
                     }
                 }
+            }
+        }
+
+        /// <summary>
+        /// Puts the cell in place of the row's cell at index. Mono's cell collection inserts on
+        /// the indexer's set (the row gains a cell and the old one moves right); the moved cell is
+        /// taken out again, so the row keeps one cell a column as under .NET.
+        /// </summary>
+        private static void SetCell(DataGridViewRow row, int index, DataGridViewCell cell)
+        {
+            int count = row.Cells.Count;
+            row.Cells[index] = cell;
+            if (row.Cells.Count > count)
+            {
+                row.Cells.RemoveAt(index + 1);
             }
         }
 
