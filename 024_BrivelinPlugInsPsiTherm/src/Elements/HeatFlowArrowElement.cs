@@ -238,7 +238,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 propesX.drawHeatFlowArrows = true;
                 // The Undo and Destroy flags are handed to the view object, which then takes part
                 // in undo and is disposed with the view.
-                V2DPsiTherm v = new V2DPsiTherm(flow, propesX, V2DObjectBehaviorFlags.Undo | V2DObjectBehaviorFlags.Destroy);
+                V2DPsiTherm v = new V2DPsiTherm(flow, propesX, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Undo | V2DObjectBehaviorFlags.Destroy);
                 viewMan.InsertV2DObject(this, v);
             }
             catch (Exception error)

@@ -246,7 +246,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 						V2DPsiThermProps.drawIsotherms = false;
 
 						V2DPsiTherm V2DPsiThermObj = new V2DPsiTherm(actPlot, V2DPsiThermProps
-																	 , V2DObjectBehaviorFlags.MouseSensitive | V2DObjectBehaviorFlags.Saveable);
+																	 , V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.MouseSensitive | V2DObjectBehaviorFlags.Saveable);
 
 						// The inserted object is mouse-sensitive and saveable, per the flags given
 						// to it above.

@@ -841,7 +841,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 					FillProps.FillProps.FillStyle = FillStyle.transparent;
 					FillProps.LineProps.PenStyle = PenStyle.dot;
 					FillProps.LineProps.LineColor = Color.LightGray;
-					viewMan.InsertPoly3(this, poly, FillProps.LineProps, FillProps.FillProps, V2DObjectBehaviorFlags.ModifySelection | V2DObjectBehaviorFlags.ViewNavigation);
+					viewMan.InsertPoly3(this, poly, FillProps.LineProps, FillProps.FillProps, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.ModifySelection | V2DObjectBehaviorFlags.ViewNavigation);
 				}
 				Props.DrawMacroElements = false;
 			}
@@ -858,7 +858,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 						// The modulo joins the last point back to the first, so each contour is
 						// drawn closed.
 						int num = (i + 1) % poly3.Points.Count;
-						viewMan.InsertLineSegment(obj, poly3.Points[i], poly3.Points[num], line, V2DObjectBehaviorFlags.ModifySelection | V2DObjectBehaviorFlags.ViewNavigation | V2DObjectBehaviorFlags.Snap);
+						viewMan.InsertLineSegment(obj, poly3.Points[i], poly3.Points[num], line, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.ModifySelection | V2DObjectBehaviorFlags.ViewNavigation | V2DObjectBehaviorFlags.Snap);
 					}
 				}
 			}

@@ -528,7 +528,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
                     drawProperties.drawIsotherms = false;
                     
-                    V2DPsiTherm psiTherm = new V2DPsiTherm(flowPlot, drawProperties, V2DObjectBehaviorFlags.DrawFrame | V2DObjectBehaviorFlags.VectorDraw);
+                    V2DPsiTherm psiTherm = new V2DPsiTherm(flowPlot, drawProperties, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.DrawFrame | V2DObjectBehaviorFlags.VectorDraw);
 
                     if (psiTherm != null)
                     {
@@ -783,7 +783,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                     drawProperties.drawIsoTextHeight = detailElement.PsiProps.DrawIsoLetteringHeight;
 
 
-                    V2DPsiTherm psiTherm = new V2DPsiTherm(flowPlot, drawProperties, V2DObjectBehaviorFlags.DrawFrame | V2DObjectBehaviorFlags.VectorDraw);
+                    V2DPsiTherm psiTherm = new V2DPsiTherm(flowPlot, drawProperties, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.DrawFrame | V2DObjectBehaviorFlags.VectorDraw);
                     if (psiTherm != null)
                     {
                         viewMan.InsertV2DObject(this, psiTherm);
@@ -1002,7 +1002,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
             Vector3 textPos = new Vector3(node.X + dir.x * dlambda, node.Y + dir.y * dlambda, 0.0);
 
-            viewMan.InsertText(this, textPos, textProps, textHeight, textLen, V2DObjectBehaviorFlags.DrawFrame | V2DObjectBehaviorFlags.VectorDraw);
+            viewMan.InsertText(this, textPos, textProps, textHeight, textLen, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.DrawFrame | V2DObjectBehaviorFlags.VectorDraw);
         }
 
 

@@ -234,7 +234,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 					properties.DrawFreeIsoTemp = parent.PsiProps.DrawFreeIsoTemp;
 					properties.DrawFreeIsoColor = parent.PsiProps.DrawFreeIsoColor;
 
-					V2DPsiTherm v2dPsiTherm = new V2DPsiTherm(femPlot,properties, V2DObjectBehaviorFlags.OutputFlag);
+					V2DPsiTherm v2dPsiTherm = new V2DPsiTherm(femPlot,properties, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.OutputFlag);
 					viewMan.InsertV2DObject(this, v2dPsiTherm);
 
 					// Labels are placed per lettering polygon after the lines, so they are drawn
@@ -280,8 +280,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 										Vector2 centerRight = new Vector2(Parent_PosOfMinTempInside.x + scale, Parent_PosOfMinTempInside.y + scale);
 										Vector2 topLeft = new Vector2(Parent_PosOfMinTempInside.x + scale, Parent_PosOfMinTempInside.y - scale);
 										Vector2 bottomRight = new Vector2(Parent_PosOfMinTempInside.x - scale, Parent_PosOfMinTempInside.y + scale);
-										viewMan.InsertLineSegment(this, centerLeft, centerRight, lineProps, V2DObjectBehaviorFlags.OutputFlag);
-										viewMan.InsertLineSegment(this, topLeft, bottomRight, lineProps, V2DObjectBehaviorFlags.OutputFlag);
+										viewMan.InsertLineSegment(this, centerLeft, centerRight, lineProps, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.OutputFlag);
+										viewMan.InsertLineSegment(this, topLeft, bottomRight, lineProps, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.OutputFlag);
 
 										// Alpha 80 of 255 lets the isotherms show through the
 										// filled circle.
@@ -300,9 +300,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 										// a full circle, since one arc with equal start and end
 										// points would be empty.
 										Arc3 arcPart = new Arc3(center, scale, scale, start, end, normal);
-										viewMan.InsertArc3(this, arcPart, arcBorder, fillProps, V2DObjectBehaviorFlags.OutputFlag);
+										viewMan.InsertArc3(this, arcPart, arcBorder, fillProps, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.OutputFlag);
 										arcPart = new Arc3(center, scale, scale, end, start, normal);
-										viewMan.InsertArc3(this, arcPart, arcBorder, fillProps, V2DObjectBehaviorFlags.OutputFlag);
+										viewMan.InsertArc3(this, arcPart, arcBorder, fillProps, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.OutputFlag);
 									}
 									catch
 									{
@@ -523,7 +523,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 			// The label is moved 0.1 text heights along the chord, toward the side of its
 			// alignment, so it does not sit on the node.
 			Vector3 pos = new Vector3(curText.X + vec.x * scaledDistance, curText.Y + vec.y * scaledDistance, 0);
-			viewMan2D.InsertText(this, pos, textProps, textHeight, width, V2DObjectBehaviorFlags.OutputFlag);
+			viewMan2D.InsertText(this, pos, textProps, textHeight, width, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.OutputFlag);
 		}
 
 		public override void ConstructSolidGeometry()

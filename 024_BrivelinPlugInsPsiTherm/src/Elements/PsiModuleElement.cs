@@ -224,7 +224,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 // Each polygon is drawn as a light gray V2DModuleElement that carries this
                 // element's module properties. PsiModuleSymbol later reads exactly these objects
                 // back to build its outline.
-                V2DModuleElement latineModulGraph = new V2DModuleElement(poly2, fillProps, lineProps, V2DObjectBehaviorFlags.NotPickableInsideByUI | V2DObjectBehaviorFlags.NoProperties);
+                V2DModuleElement latineModulGraph = new V2DModuleElement(poly2, fillProps, lineProps, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.NotPickableInsideByUI | V2DObjectBehaviorFlags.NoProperties);
                 latineModulGraph.ModuleProps = this.PsiModuleProperties;
                 viewMan.InsertV2DObject(this, latineModulGraph);
             }

@@ -394,7 +394,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 lineProps.PenStyle = Brivelin.CyGUI.Drawing.PenStyle.Solid;
                 foreach (Poly2Ex boundPoly in boundContur)
                 {
-                    V2DPolygon polyGraph = new V2DPolygon(boundPoly, fillProps, lineProps, V2DObjectBehaviorFlags.NotPickableInsideByUI | V2DObjectBehaviorFlags.NoProperties);
+                    V2DPolygon polyGraph = new V2DPolygon(boundPoly, fillProps, lineProps, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.NotPickableInsideByUI | V2DObjectBehaviorFlags.NoProperties);
                     v2dList.Add(polyGraph);
                 }
             }

@@ -258,7 +258,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                     LineProperties lp = new LineProperties(props.LineProps);
                     FillProperties fp = new FillProperties(props.FillProps);
 
-                    V2DUValueSectionElement vp = new V2DUValueSectionElement(poly, fp, lp, V2DObjectBehaviorFlags.UValueSectionElement);
+                    V2DUValueSectionElement vp = new V2DUValueSectionElement(poly, fp, lp, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.UValueSectionElement);
                     vp.UValueProps = UValProps;
                     vp.StartPoint = startPoint.Clone() as Vector3;
                     vp.EndPoint = endPoint.Clone() as Vector3;
@@ -266,7 +266,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 }
                 else
                 {
-                    V2DUValueSectionElement vp = new V2DUValueSectionElement(poly, props.FillProps, props.LineProps, V2DObjectBehaviorFlags.UValueSectionElement);
+                    V2DUValueSectionElement vp = new V2DUValueSectionElement(poly, props.FillProps, props.LineProps, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.UValueSectionElement);
                     vp.UValueProps = UValProps;
                     vp.StartPoint = startPoint.Clone() as Vector3;
                     vp.EndPoint = endPoint.Clone() as Vector3;
@@ -311,12 +311,12 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 // The text in color only exist in the 2D tools for previewing, 
                 // so this can be handled differently
                 if (tempColor == Color.Empty)
-                    viewMan.InsertText(this, textPos, txtProps, frontSize, minFrontSize, Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.Text);
+                    viewMan.InsertText(this, textPos, txtProps, frontSize, minFrontSize, Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.Visible | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.Text);
                 else
                 {
                     TextProperties txtProps1 = new TextProperties(txtProps);
                     txtProps1.TextData.Color = tempColor;
-                    viewMan.InsertText(this, textPos, txtProps1, frontSize, minFrontSize, Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.Text);
+                    viewMan.InsertText(this, textPos, txtProps1, frontSize, minFrontSize, Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.Visible | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.Text);
                 }
             }
             catch (Exception ex)

@@ -367,7 +367,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
 
                     b.FillProperties.FillStyle = FillStyle.Solid;
 
-                    V2DPolygon tile = new V2DPolygon(c, b.FillProperties, b, V2DObjectBehaviorFlags.Select | V2DObjectBehaviorFlags.Unlimited);
+                    V2DPolygon tile = new V2DPolygon(c, b.FillProperties, b, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Select | V2DObjectBehaviorFlags.Unlimited);
                     v2DObjList.Add(tile);
                     #endregion
 

@@ -331,7 +331,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
             {
                 LineProperties blp = new LineProperties(LineStyle.Solid, 0.18f, lp.LineColor);
                 FillProperties bfp = new FillProperties(FillStyle.None, fp.FillColor, fp.HatchStyle);
-                V2DObjectBehaviorFlags blpf = V2DObjectBehaviorFlags.Selectable
+                V2DObjectBehaviorFlags blpf = V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable
                                               | V2DObjectBehaviorFlags.HasTransformation
                                               | V2DObjectBehaviorFlags.HasObjectLayer;
                 // The first arrow sits at the segment midpoint, shifted by -M across the line into
@@ -441,7 +441,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
                 txtProps.TextData.VAlign = VAlignment.Center;
 
                 tm.InsertText(this, aligment, txtProps, height, width
-                              , V2DObjectBehaviorFlags.Selectable
+                              , V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable
                                 | V2DObjectBehaviorFlags.HasTransformation
                                 | V2DObjectBehaviorFlags.HasObjectLayer);
 
@@ -458,7 +458,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
                     Poly3 innerPoly = new Circle3(aligment, rad, new Vector3(0, 0, 1)).Discretize();
 
                     tm.InsertPoly3Ex(this, new Poly3Ex(innerPoly), blp, bfp
-                                     , V2DObjectBehaviorFlags.Selectable
+                                     , V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable
                                        | V2DObjectBehaviorFlags.HasTransformation
                                        | V2DObjectBehaviorFlags.HasContextMenu
                                        | V2DObjectBehaviorFlags.HasObjectLayer);
@@ -655,7 +655,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
                 LineProperties lp = new LineProperties(props2D.LineProps.LineStyle, props2D.LineProps.Width, color);
                 FillProperties fp = new FillProperties(props2D.FillProps.FillStyle, color);
 
-                V2DBoundaryElement pre = new V2DBoundaryElement(new Poly2(poly), fp, lp, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.HasTransformation | V2DObjectBehaviorFlags.HasContextMenu);
+                V2DBoundaryElement pre = new V2DBoundaryElement(new Poly2(poly), fp, lp, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.HasTransformation | V2DObjectBehaviorFlags.HasContextMenu);
                 pre.DrawingPriority = DrawingPriority;
 
                 pre.BoundProps = BoundProps;
@@ -714,7 +714,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
                     // and its circle.
                     if (!drawOnlyRoomNumber)
                     {
-                        V2DBoundaryElement pre = new V2DBoundaryElement(new Poly2(poly), fp, lp, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.HasTransformation | V2DObjectBehaviorFlags.HasContextMenu);
+                        V2DBoundaryElement pre = new V2DBoundaryElement(new Poly2(poly), fp, lp, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.HasTransformation | V2DObjectBehaviorFlags.HasContextMenu);
                         pre.DrawingPriority = DrawingPriority;
                         
                         pre.BoundProps = BoundProps;
@@ -731,7 +731,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
             // unchanged. No colour override applies.
             if (!drawOnlyRoomNumber)
             {
-                V2DBoundaryElement pre = new V2DBoundaryElement(new Poly2(poly), Props2D.FillProps, Props2D.LineProps, V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.HasTransformation | V2DObjectBehaviorFlags.HasContextMenu);
+                V2DBoundaryElement pre = new V2DBoundaryElement(new Poly2(poly), Props2D.FillProps, Props2D.LineProps, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.HasTransformation | V2DObjectBehaviorFlags.HasContextMenu);
                 pre.DrawingPriority = DrawingPriority;
                 pre.BoundProps = BoundProps;
                 viewMan.InsertV2DObject(this, pre);

@@ -317,7 +317,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
                     lineProp.FillProperties.FillStyle = FillStyle.Solid;
 
                     // create v2dpolygon and add it to list
-                    V2DPolygon v2dPoly = new V2DPolygon(poly, lineProp.FillProperties, lineProp, V2DObjectBehaviorFlags.ElementSpecific | V2DObjectBehaviorFlags.BlockSelection);
+                    V2DPolygon v2dPoly = new V2DPolygon(poly, lineProp.FillProperties, lineProp, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.ElementSpecific | V2DObjectBehaviorFlags.BlockSelection);
                     colList.Add(v2dPoly);
                 }
 
@@ -389,7 +389,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
                     lineProp.FillProperties.FillStyle = FillStyle.Solid;
 
                     // create v2dpolygon and add it to list
-                    V2DPolygon v2dPoly = new V2DPolygon(poly, lineProp.FillProperties, lineProp, V2DObjectBehaviorFlags.ElementSpecific | V2DObjectBehaviorFlags.BlockSelection);
+                    V2DPolygon v2dPoly = new V2DPolygon(poly, lineProp.FillProperties, lineProp, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.ElementSpecific | V2DObjectBehaviorFlags.BlockSelection);
                     colList.Add(v2dPoly);
                 }
 
@@ -414,7 +414,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
             LineProperties lineProp = new LineProperties();
             lineProp.FillProperties = new FillProperties();
             lineProp.FillProperties.FillStyle = FillStyle.NoFill;
-            V2DPolygon v2dPoly = new V2DPolygon(poly, lineProp.FillProperties, lineProp, V2DObjectBehaviorFlags.ElementSpecific | V2DObjectBehaviorFlags.BlockSelection);
+            V2DPolygon v2dPoly = new V2DPolygon(poly, lineProp.FillProperties, lineProp, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.ElementSpecific | V2DObjectBehaviorFlags.BlockSelection);
             L.InsertV2DObject(this, v2dPoly);
         }
         #endregion
@@ -546,7 +546,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
 
                 // create tesxt and add it to list
                 Vector3 topleft = new Vector3(p0.x, valY, 0);
-                L.InsertText(this, topleft, textProp, sizeFactor, sizeFactor_2, V2DObjectBehaviorFlags.ElementSpecific | V2DObjectBehaviorFlags.BlockSelection);
+                L.InsertText(this, topleft, textProp, sizeFactor, sizeFactor_2, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.ElementSpecific | V2DObjectBehaviorFlags.BlockSelection);
                 min -= step;
             }
 

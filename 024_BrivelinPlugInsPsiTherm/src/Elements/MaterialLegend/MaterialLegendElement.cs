@@ -281,7 +281,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
                     colBorder.FillProperties = new FillProperties();
                     colBorder.FillProperties.FillColor = fillColor;
                     colBorder.FillProperties.FillStyle = FillStyle.Quadtree;
-                    V2DPolygon clrQuad = new V2DPolygon(colorQuad, colBorder.FillProperties, colBorder, V2DObjectBehaviorFlags.CanSnap | V2DObjectBehaviorFlags.HasNonZeroArea);
+                    V2DPolygon clrQuad = new V2DPolygon(colorQuad, colBorder.FillProperties, colBorder, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.CanSnap | V2DObjectBehaviorFlags.HasNonZeroArea);
                     int j2 = newV2DList.Add(clrQuad);
 
                     // Row pitch is TextSize plus 20 %. For example, TextSize 2 moves each row down

@@ -1128,7 +1128,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
 				rect, 
 				lProps, 
 				fProps, 
-				V2DObjectBehaviorFlags.SnapToPoint);
+				V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.SnapToPoint);
 
 			// The text gets its own copy, so later changes to txtProps do not change text that is
 			// already inserted.

@@ -312,7 +312,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
                             // The label sits at the centroid of the first contour only. Other
                             // bound polys get no label.
                             Vector3 p = new Vector3(element.BoundPolys[0].Contours[0].GetCentroid());
-                            viewMan.InsertText(element as BaseObject, p, properties, fh, Dist, V2DObjectBehaviorFlags.PartOfSectionOrSel);
+                            viewMan.InsertText(element as BaseObject, p, properties, fh, Dist, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.PartOfSectionOrSel);
                         }
                     }
                 }
@@ -364,7 +364,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
                     if (BoundPolys.Count > 0) {
                         if (d.PsiProps.DrawFillElements || tempFillSchematic) {
                             // Prüfen ob gesamtet Element ausgefüllt werden muss                            
-                            InsertBoundPolys(this, viewMan, lp, fp, V2DObjectBehaviorFlags.PartOfDetail | V2DObjectBehaviorFlags.PartOfSectionOrSel | V2DObjectBehaviorFlags.IsV2DClosed);
+                            InsertBoundPolys(this, viewMan, lp, fp, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.PartOfDetail | V2DObjectBehaviorFlags.PartOfSectionOrSel | V2DObjectBehaviorFlags.IsV2DClosed);
                         }
                         else {
                             // Polyreihe zeigen
@@ -384,7 +384,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
             lp = Props2D.LineProps;
             fp = Props2D.FillProps;
             if (BoundPolys.Count > 0) {
-				InsertBoundPolys(this, viewMan, lp, fp, V2DObjectBehaviorFlags.PartOfDetail | V2DObjectBehaviorFlags.PartOfSectionOrSel | V2DObjectBehaviorFlags.IsV2DClosed);
+				InsertBoundPolys(this, viewMan, lp, fp, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.PartOfDetail | V2DObjectBehaviorFlags.PartOfSectionOrSel | V2DObjectBehaviorFlags.IsV2DClosed);
 			}
 			else
 				InsertOuterPoly(viewMan, lp, fp);
@@ -396,12 +396,12 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
             // poly first.
             if (viewMan is ViewManSection) {
                 ViewManSection section = viewMan as ViewManSection;
-                section.InsertPoly3NoClip(this, this.poly, lineProperties, fillProperties, V2DObjectBehaviorFlags.PartOfDetail | V2DObjectBehaviorFlags.PartOfSectionOrSel | V2DObjectBehaviorFlags.IsV2DClosed);
+                section.InsertPoly3NoClip(this, this.poly, lineProperties, fillProperties, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.PartOfDetail | V2DObjectBehaviorFlags.PartOfSectionOrSel | V2DObjectBehaviorFlags.IsV2DClosed);
                 return;
             }
 			try {
 
-				V2DSuperElementPoly bPoly = new V2DSuperElementPoly(new Poly2Ex(new Poly2(poly)), fillProperties, lineProperties, V2DObjectBehaviorFlags.PartOfDetail | V2DObjectBehaviorFlags.PartOfSectionOrSel | V2DObjectBehaviorFlags.IsV2DClosed, this.DrawingPriority);
+				V2DSuperElementPoly bPoly = new V2DSuperElementPoly(new Poly2Ex(new Poly2(poly)), fillProperties, lineProperties, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.PartOfDetail | V2DObjectBehaviorFlags.PartOfSectionOrSel | V2DObjectBehaviorFlags.IsV2DClosed, this.DrawingPriority);
                 bPoly.SuperProps = this.SuperProps;
                 bPoly.Fill2Dprops = this.Props2D;
 				// Insert / Update polygon from superelement

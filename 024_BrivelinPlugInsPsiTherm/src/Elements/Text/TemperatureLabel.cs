@@ -237,13 +237,13 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Text
 					{
 						sectionViewMan.InsertLineSegmentNoClip( this, textShiftPosition,
 						textShiftPosition + unitX * ( rWidth ),
-						tempLabelPropsTouse.LineProps, Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.PickAwareFlags | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.EditAwareFlag );
+						tempLabelPropsTouse.LineProps, Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.Visible | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.PickAwareFlags | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.EditAwareFlag );
 					}
 					else
 					{
 						viewMan.InsertLineSegment( this, textShiftPosition,
 						textShiftPosition + unitX * ( rWidth ),
-						tempLabelPropsTouse.LineProps, Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.PickAwareFlags | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.EditAwareFlag );
+						tempLabelPropsTouse.LineProps, Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.Visible | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.PickAwareFlags | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.EditAwareFlag );
 
 					}
 				}
@@ -258,7 +258,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Text
 							attachmentPoints[0],
 							labelPosition,
 							tempLabelPropsTouse.LineProps,
-							Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.PickAwareFlags | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.EditAwareFlag,
+							Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.Visible | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.PickAwareFlags | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.EditAwareFlag,
 							17 );
 						}
 						else
@@ -267,7 +267,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Text
 							attachmentPoints[0],
 							labelPosition,
 							tempLabelPropsTouse.LineProps,
-							Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.PickAwareFlags | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.EditAwareFlag,
+							Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.Visible | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.PickAwareFlags | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.EditAwareFlag,
 							17 );
 						}
 					}
@@ -278,7 +278,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Text
 				{
 					viewMan.InsertText( this, labelInsertPosition,
 					textPropsTouse, rectHeight, rectWidth,
-					Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.PickAwareFlags | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.EditAwareFlag,
+					Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.Visible | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.PickAwareFlags | Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.EditAwareFlag,
 					17 );
 				}
 			}
