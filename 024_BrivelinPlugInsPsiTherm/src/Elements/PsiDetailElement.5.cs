@@ -539,7 +539,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             List<BoundaryFlowEntry> heatFlowEntriesToDelete = new List<BoundaryFlowEntry>();
 
             // Innenseite Mindest-Flächentemperatur suchen
-            foreach (NE node in this.mesh2D.Boundaries)
+            // The f-value solver got the f-value lines (SubBoundaries, as the mesh hands them on for
+            // FE.M); their section numbers are the ones the flow entries carry.
+            foreach (NE node in this.mesh2D.SubBoundaries)
             {
                 BoundaryFlowEntry flowLine = SearchSector(modulBoundaryFlowEntries, node); // BoundaryFlowEntry
                 if (flowLine == null)

@@ -106,7 +106,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                 {
                     BoundaryFlowEntry be = me.Current;
                     string writeProRow3;
-                    if (be.typ == (int)BoundaryType.adiabat)
+                    if (be.typ == ConditionFlux)
                     {
                         writeProRow3 = string.Format(writeProRow2, new Object[]
                                                                        {
@@ -139,7 +139,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                         }
                     }
                     // The sum line is printed later only when no exside boundary exists.
-                    if (be.typ == (int)BoundaryType.outside)
+                    if (be.typ == ConditionTemperature)
                         bBCFound = true;
                 }
             }
@@ -489,7 +489,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                     bi.Rs = entry.rs;
                     bi.Temperature = entry.tem;
                     bi.Typ = entry.GetTypName();
-                    bi.IsAdiabat = (entry.typ == (int) BoundaryType.adiabat);
+                    bi.IsAdiabat = (entry.typ == ConditionFlux);
                     items.Add(bi);
                 }
             }
@@ -544,7 +544,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                 while (flowEnum.MoveNext())
                 {
                     DraraLio.Fem2DHeat.BoundaryFlowEntry entry = flowEnum.Current;
-                    if (entry.typ != (int) BoundaryType.outside && entry.typ != (int) BoundaryType.insideFree)
+                    if (entry.typ != ConditionTemperature && entry.typ != ConditionConvection)
                         continue;
                     if (first)
                     {
@@ -650,8 +650,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                     if (entry.q > 0.0)
                         currentHeatFlow += Math.Abs(entry.q);
 
-                    if (entry.typ == (int) BoundaryType.outside ||
-                        (entry.rs < Mesh2D.mc_eps_lin && entry.typ == (int) BoundaryType.insideFree))
+                    if (entry.typ == ConditionTemperature ||
+                        (entry.rs < Mesh2D.mc_eps_lin && entry.typ == ConditionConvection))
                         hasTemperatureBoundary = true;
                 }
             }

@@ -11,6 +11,14 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
     public partial class PsiDetailElement
     {
         /// <summary>
+        /// The kinds of condition the solver reports a section with (BoundaryFlowEntry.typ): a fixed
+        /// temperature, a heat flux (the adiabatic edges), convection. The protocol's tests read
+        /// them under BoundaryType values of another version's numbering (outside, adiabat,
+        /// insideFree).
+        /// </summary>
+        private const int ConditionTemperature = 1, ConditionFlux = 2, ConditionConvection = 3;
+
+        /// <summary>
         /// The condition of a boundary line as both solvers read it: a surface resistance of
         /// (nearly) zero fixes the temperature (kind 1, value1 the temperature); else convection
         /// (kind 3, value1 the conductance 1/Rs, value2 the air temperature). The data set names
