@@ -154,6 +154,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                         {
                             case ePsiThermTypeOfCalculation.psiValue: // PsiValue calculation
                                 this.WriteCalcResults();
+                                if (this.PsiProps.CalcWithMultiTemp)
+                                {
+                                    this.CalcRoomMatrix();
+                                }
                                 break;
                             case ePsiThermTypeOfCalculation.fValue: // F-Value calculation
                                 this.CalcFValues();

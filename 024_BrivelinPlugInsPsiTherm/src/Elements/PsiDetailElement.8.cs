@@ -1,10 +1,14 @@
 using System;
+using System.Collections.Generic;
+using A;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyCore;
 using Brivelin.PlugIns.PsiTherm.Forms;
+using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
+using Brivelin.PlugIns.PsiTherm.L2DMatrix;
 
 namespace Brivelin.PlugIns.PsiTherm.Elements
 {
@@ -211,6 +215,110 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         private bool LimitAreaConductivities(bool isHeatFlowConverged, ref double heatFlowPerMeter)
         {
             return true;
+        }
+
+        /// <summary>
+        /// The coupling coefficients of the room matrix (CalcWithMultiTemp; in no file, written from
+        /// the matrix's readers: the L2D page's grid and room picture, L2DPsi.CalcSumL2Dij,
+        /// IsCalculated). For each room of the matrix its boundaries are set to 1 K and every other
+        /// boundary with a temperature to 0 K, and the psi mesh is solved again: the room's own slot
+        /// takes its whole coupling, a neighbour's slot the flow arriving at that room's boundaries,
+        /// both per kelvin and negative where the flow leaves the room (as the matrix keeps them);
+        /// the room keeps the temperature picture of its run. The boundaries' own temperatures are
+        /// put back afterwards.
+        /// </summary>
+        private void CalcRoomMatrix()
+        {
+            L2DRoomMatrix matrix = this.PsiProps.RoomMatrix;
+            if (matrix == null || this.mesh2D == null)
+            {
+                return;
+            }
+            List<double> ownTemperatures = new List<double>();
+            foreach (NE line in this.mesh2D.Boundaries)
+            {
+                ownTemperatures.Add(line.go == 1 ? line.gp : line.M);
+            }
+            try
+            {
+                for (int i = 0; i < matrix.RoomList.Count; i++)
+                {
+                    L2DRoomData room = matrix.RoomList[i];
+                    foreach (NE line in this.mesh2D.Boundaries)
+                    {
+                        SetLineTemperature(line, RoomOf(line) == room.RoomID ? 1.0 : 0.0);
+                    }
+                    DraraLio.HeatConduction2D heat = this.mesh2D.CreateHeatConduction(A.FE.L);
+                    if (heat == null || !heat.ExternStep005_Solve())
+                    {
+                        continue;
+                    }
+                    Dictionary<int, double> roomFlows = new Dictionary<int, double>();
+                    foreach (DraraLio.Fem2DHeat.BoundaryFlowEntry entry in heat.CalcBoundaryFlowList())
+                    {
+                        foreach (NE line in this.mesh2D.Boundaries)
+                        {
+                            if (line.gr == entry.sec)
+                            {
+                                double flow;
+                                roomFlows.TryGetValue(RoomOf(line), out flow);
+                                roomFlows[RoomOf(line)] = flow + entry.q;
+                                break;
+                            }
+                        }
+                    }
+                    while (room.HeatFlowList.Count < room.NeigIdList.Count)
+                    {
+                        room.HeatFlowList.Add(0.0);
+                    }
+                    for (int j = 0; j < room.NeigIdList.Count; j++)
+                    {
+                        double flow = 0.0;
+                        if (room.NeigIdList[j] >= 0)
+                        {
+                            roomFlows.TryGetValue(room.NeigIdList[j], out flow);
+                        }
+                        else if (j == i)
+                        {
+                            roomFlows.TryGetValue(room.RoomID, out flow);
+                            flow = -flow;
+                        }
+                        room.HeatFlowList[j] = flow;
+                    }
+                    room.FemPlot = heat.GetSolutionToDraw((float)this.PsiProps.DrawIsoStepDistance, this.PsiProps.GetFreeIsothermesTemperatures());
+                }
+            }
+            finally
+            {
+                for (int k = 0; k < this.mesh2D.Boundaries.Count; k++)
+                {
+                    SetLineTemperature(this.mesh2D.Boundaries[k], ownTemperatures[k]);
+                }
+            }
+        }
+
+        /// <summary>The room number of a boundary line's element (-1 for none, adiabatic lines included).</summary>
+        private static int RoomOf(NE line)
+        {
+            BoundaryElement boundary = line.gs as BoundaryElement;
+            if (boundary == null || boundary.BoundProps == null || boundary.BoundProps.BoundType == BoundaryType.adiabat)
+            {
+                return -1;
+            }
+            return boundary.BoundProps.RoomNumber;
+        }
+
+        /// <summary>The temperature of a line: the fixed one, or the air's under convection.</summary>
+        private static void SetLineTemperature(NE line, double temperature)
+        {
+            if (line.go == 1)
+            {
+                line.gp = temperature;
+            }
+            else if (line.go == 3)
+            {
+                line.M = temperature;
+            }
         }
 
         /// <summary>
