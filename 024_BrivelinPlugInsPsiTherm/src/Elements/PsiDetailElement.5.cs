@@ -154,6 +154,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                         {
                             case ePsiThermTypeOfCalculation.psiValue: // PsiValue calculation
                                 this.WriteCalcResults();
+                                if (this.PsiProps.CalcWithMultiTemp)
+                                {
+                                    this.CalcRoomMatrix();
+                                }
                                 break;
                             case ePsiThermTypeOfCalculation.fValue: // F-Value calculation
                                 this.CalcFValues();
@@ -539,7 +543,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             List<BoundaryFlowEntry> heatFlowEntriesToDelete = new List<BoundaryFlowEntry>();
 
             // Innenseite Mindest-Flächentemperatur suchen
-            foreach (NE node in this.mesh2D.Boundaries)
+            // The f-value solver got the f-value lines (SubBoundaries, as the mesh hands them on for
+            // FE.M); their section numbers are the ones the flow entries carry.
+            foreach (NE node in this.mesh2D.SubBoundaries)
             {
                 BoundaryFlowEntry flowLine = SearchSector(modulBoundaryFlowEntries, node); // BoundaryFlowEntry
                 if (flowLine == null)
