@@ -333,7 +333,6 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                 // Es wird direkt berechnet
                 psiView.PsiDetailElement.PsiProps.CalcWithFemCalculation = true;
                 psiView.PsiDetailElement.ExternCalc(psiView.View, false);
-                psiView.PsiDetailElement.PsiProps.RoomMatrix.CalcHeatFlows(psiView.PsiDetailElement.Mesh);
                 CalcL2DMatrixCrtl.InitDataGridView(psiView, this, m_DataGridView, m_RoomColumn);
                 SetAvailability();
             }

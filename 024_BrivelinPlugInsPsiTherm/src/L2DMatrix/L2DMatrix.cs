@@ -385,59 +385,6 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			psiValueList.Clear();
 		}
 
-		/// <summary>
-		/// Fills the rooms' heat flows from the detail's mesh: for each room i its boundaries at 1 K
-		/// and all others at 0 K, solved; HeatFlowList[j] is the coupling coefficient L2D of room i
-		/// and room j in W/(m K), negative as the matrix keeps it (-HeatFlowList[j] is shown and
-		/// summed): the flow the solver gives into room j's boundaries, on the diagonal the flow
-		/// leaving room i's (its coupling with all others). The boundaries' temperatures are set
-		/// back afterwards. False without a mesh or when a solve fails.
-		/// </summary>
-		internal bool CalcHeatFlows(Brivelin.PlugIns.PsiTherm.Mesh.Mesh2D mesh) {
-			if (mesh==null) { return false; }
-			System.Collections.Generic.List<A.NE> bounds = mesh.Boundaries;
-			double[] saved = new double[bounds.Count];
-			for (int k=0; k<bounds.Count; ++k) { saved[k] = Temperature(bounds[k]); }
-			try {
-				foreach (L2DRoomData room in roomList) {
-					for (int k=0; k<bounds.Count; ++k) {
-						SetTemperature(bounds[k], RoomNumber(bounds[k])==room.RoomID ? 1.0 : 0.0);
-					}
-					DraraLio.HeatConduction2D heat = mesh.CreateHeatConduction(A.FE.L);
-					if (!heat.ExternStep005_Solve()) { return false; }
-					System.Collections.Generic.List<BoundaryFlowEntry> flows = heat.CalcBoundaryFlowList();
-					room.HeatFlowList.Clear();
-					foreach (L2DRoomData other in roomList) {
-						double q = 0;
-						foreach (BoundaryFlowEntry flow in flows) {
-							foreach (A.NE bound in bounds) {
-								if (bound.gr==flow.sec && RoomNumber(bound)==other.RoomID) { q += flow.q; break; }
-							}
-						}
-						room.HeatFlowList.Add(other==room ? -q : q);
-					}
-				}
-				return true;
-			} finally {
-				for (int k=0; k<bounds.Count; ++k) { SetTemperature(bounds[k], saved[k]); }
-			}
-		}
-
-		// A boundary line of the mesh keeps its air temperature as value 2 under convection (kind
-		// 3) and its surface temperature as value 1 when fixed (kind 1); adiabatic lines have none.
-		private static double Temperature(A.NE bound) {
-			return bound.go==1 ? bound.gp : bound.M;
-		}
-
-		private static void SetTemperature(A.NE bound, double temperature) {
-			if (bound.go==1) { bound.gp = temperature; } else if (bound.go==3) { bound.M = temperature; }
-		}
-
-		private static int RoomNumber(A.NE bound) {
-			Brivelin.PlugIns.PsiTherm.Elements.Boundarys.BoundaryElement element = bound.gs as Brivelin.PlugIns.PsiTherm.Elements.Boundarys.BoundaryElement;
-			return element!=null ? element.BoundProps.RoomNumber : -1;
-		}
-
 		public void CopyValuesFrom(L2DRoomMatrix src) {
 			// A null source leaves the current contents untouched.
 			if (src==null) { return; }
