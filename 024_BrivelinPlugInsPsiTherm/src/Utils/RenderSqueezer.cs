@@ -193,7 +193,7 @@ namespace Brivelin.PlugIns.PsiTherm.Utils
 
             // Labels are inserted with NoSelectHit, so clicks in the view cannot select them.
             viewMan.InsertText(baseObject, position,
-                textProperty, textHight, textWidth, V2DObjectBehaviorFlags.SelectionNotSensitive);
+                textProperty, textHight, textWidth, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.SelectionNotSensitive);
         }
 
         #endregion //Insert Text Object
