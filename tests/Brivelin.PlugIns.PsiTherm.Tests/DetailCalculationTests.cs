@@ -1,0 +1,191 @@
+using System;
+using System.Linq;
+using Brivelin.CyAEC.Materials;
+using Brivelin.CyCore;
+using Brivelin.CyCore.Tests;
+using Brivelin.CyMath;
+using Brivelin.CyMath.Geo2D;
+using Brivelin.PrilaZo.IO;
+using Brivelin.PlugIns.PsiTherm.Elements;
+using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
+using Brivelin.PlugIns.PsiTherm.L2DMatrix;
+using Xunit;
+using Application = Brivelin.CyCore.Application;
+
+namespace Brivelin.PlugIns.PsiTherm.Tests
+{
+    /// <summary>The core started once with an MDI host, as the program does; message boxes are closed as a user would.</summary>
+    public class DetailFixture : IDisposable
+    {
+        readonly TestHost host = new TestHost();
+        readonly System.Windows.Forms.Timer closer = new System.Windows.Forms.Timer { Interval = 100 };
+
+        public DetailFixture()
+        {
+            closer.Tick += delegate
+            {
+                foreach (System.Windows.Forms.Form form in System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().ToList())
+                    if (form.Modal)
+                        form.DialogResult = System.Windows.Forms.DialogResult.OK;
+            };
+            closer.Start();
+            IOManager.Initialize();
+            Application.Initialize();
+            Application.RegisterCoreBaseObjectTypes();
+            Application.RegisterCoreBaseProperties();
+            Application.MDIParent = host;
+            host.Show();
+        }
+
+        public void Dispose()
+        {
+            closer.Dispose();
+            host.Close();
+            host.Dispose();
+        }
+    }
+
+    /// <summary>
+    /// A detail drawn through the plug-in's own element calls (CreateHeatArea, CreateHeatBoundary) and calculated
+    /// through its calculation (ExternCalc: protocol, mesh, FEM, results), against hand results.
+    /// </summary>
+    public class DetailCalculationTests : IClassFixture<DetailFixture>
+    {
+        public DetailCalculationTests(DetailFixture core) { }
+
+        static Poly2 Poly(params double[] xy)
+        {
+            Poly2 p = new Poly2();
+            for (int i = 0; i < xy.Length; i += 2)
+                p.Points.Add(new Vector2(xy[i], xy[i + 1]));
+            return p;
+        }
+
+        static PsiDetailElement Detail(out IView view)
+        {
+            Application.DocManager.NewDocument(false, null);
+            Document doc = (Document)Application.DocList[Application.DocList.Count - 1];
+            ViewManGraphics viewMan = new ViewManGraphics(doc, null);
+            viewMan.Scale = 0.1;
+            view = Application.CreateView(doc, viewMan, doc.ActiveFoil, false);
+            ViewMapGeo viewMap = (ViewMapGeo)view.ViewMap;
+            viewMap.ActiveFoil = viewMap.ViewFoil;
+            PsiDetailElement detail = new PsiDetailElement(doc,
+                new Brivelin.CyCore.Graphics2D.Filled2DProperties(typeof(PsiDetailElement), 0, Brivelin.CyCore.Graphics2D.Filled2DType.AECFill),
+                new PsiDetailProperties(typeof(PsiDetailElement), 0));
+            doc.InsertExclusively(detail, viewMap, Document.UndoMode.On);
+            return detail;
+        }
+
+        // A zone of the given conductivity. Without a material database the zone has no material of its own
+        // (CreateHeatArea then copies into the shared default), so the material is given to the zone as well.
+        static void Zone(PsiDetailElement detail, Poly2 outline, double lambda)
+        {
+            AECMaterialData data = new AECMaterialData("lambda " + lambda);
+            data.ThermalConductivity = lambda;
+            Assert.True(detail.CreateHeatArea(outline, new AECMaterial(data), false, eMeshDensity.middle, false));
+            ((SuperElementPoly)detail.LastObject).SuperProps.Materials.Add(new AECMaterial(data));
+        }
+
+        // A wall of 0.2 m (lambda 1.0) and 0.1 m (lambda 0.05), 1 m high; inside 20 °C (psi Rsi 0.13, f Rsi 0.25),
+        // outside -5 °C (Rse 0.04).
+        static PsiDetailElement Wall(out IView view)
+        {
+            PsiDetailElement detail = Detail(out view);
+            Zone(detail, Poly(0, 0, 0.2, 0, 0.2, 1, 0, 1), 1.0);
+            Zone(detail, Poly(0.2, 0, 0.3, 0, 0.3, 1, 0.2, 1), 0.05);
+            Assert.True(detail.CreateHeatBoundary(BoundaryType.inside, Poly(0, 1, 0, 0), System.Drawing.Color.Red, "i", 20, 0.13, 20, 0.25));
+            Assert.True(detail.CreateHeatBoundary(BoundaryType.outside, Poly(0.3, 0, 0.3, 1), System.Drawing.Color.Blue, "e", -5, 0.04, -5, 0.04));
+            return detail;
+        }
+
+        // By hand: R = 0.13 + 0.2 / 1.0 + 0.1 / 0.05 + 0.04 = 2.37 m²K/W, q = 25 / 2.37 = 10.549 W/m; with the
+        // automatic temperature difference (25 K between the boundaries) L2D = q / 25 = 0.42194 W/(m K).
+        [Fact]
+        public void WallHeatFlowAndCouplingAreTheHandResult()
+        {
+            IView view;
+            PsiDetailElement detail = Wall(out view);
+            detail.PsiProps.CalcType = ePsiThermTypeOfCalculation.psiValue;
+            detail.PsiProps.CalcPsiDeltaTemType = ePsiThermTypeOfDeltaTemperature.automatic;
+            detail.PsiProps.CalcWithFemCalculation = true;
+            detail.ExternCalc(view, false);
+
+            Assert.True(detail.IsCalculated());
+            Assert.Equal(25.0 / 2.37, detail.FemHeat2D.HeatFlowPerMeter, 3);
+            Assert.Equal(1.0 / 2.37, detail.ResultsPsiCalc.Value_L2D, 4);
+        }
+
+        // By hand: R = 0.25 + 0.2 + 2.0 + 0.04 = 2.49; the inside surface 20 - 25 * 0.25 / 2.49 = 17.490 °C;
+        // fRsi = (17.490 + 5) / 25 = 0.8996.
+        [Fact]
+        public void WallFRsiIsTheHandResult()
+        {
+            IView view;
+            PsiDetailElement detail = Wall(out view);
+            detail.PsiProps.CalcType = ePsiThermTypeOfCalculation.fValue;
+            detail.PsiProps.CalcWithFemCalculation = true;
+            detail.ExternCalc(view, false);
+
+            Assert.Equal(20.0 - 25.0 * 0.25 / 2.49, detail.ResultsFValCalc.CriticalTemperature, 3);
+            Assert.Equal(1.0 - 0.25 / 2.49, detail.ResultsFValCalc.Value_f_Rsi, 3);
+        }
+
+        // An outside corner of two 0.3 m walls (lambda 0.5), inside 20 °C (f Rsi 0.25), outside -5 °C: the plain
+        // wall has fRsi 1 - 0.25 / (0.25 + 0.6 + 0.04) = 0.719 by hand; the corner's coldest inside point is the
+        // inner corner, and its fRsi lies below the plain wall's.
+        [Fact]
+        public void CornerFRsiLiesBelowThePlainWallsAtTheInnerCorner()
+        {
+            IView view;
+            PsiDetailElement detail = Detail(out view);
+            Zone(detail, Poly(0, 0, 0.3, 0, 0.3, 1.3, 0, 1.3), 0.5);
+            Zone(detail, Poly(0.3, 0, 1.3, 0, 1.3, 0.3, 0.3, 0.3), 0.5);
+            Assert.True(detail.CreateHeatBoundary(BoundaryType.inside, Poly(1.3, 0.3, 0.3, 0.3, 0.3, 1.3), System.Drawing.Color.Red, "i", 20, 0.13, 20, 0.25));
+            Assert.True(detail.CreateHeatBoundary(BoundaryType.outside, Poly(0, 1.3, 0, 0, 1.3, 0), System.Drawing.Color.Blue, "e", -5, 0.04, -5, 0.04));
+            detail.PsiProps.CalcType = ePsiThermTypeOfCalculation.fValue;
+            detail.PsiProps.CalcWithFemCalculation = true;
+            detail.ExternCalc(view, false);
+
+            double fRsi = detail.ResultsFValCalc.Value_f_Rsi;
+            Assert.InRange(fRsi, 0.3, 1.0 - 0.25 / 0.89 - 0.01);
+            Assert.Equal(0.3, detail.PsiProps.FRsiCalcPosX, 2);
+            Assert.Equal(0.3, detail.PsiProps.FRsiCalcPosY, 2);
+        }
+
+        // The room matrix of the wall with the inside as room 1 and the outside as room 2: each room at 1 K against
+        // the other at 0 K couples with 1 / 2.37 W/(m K); both slots of a room keep it as a flow leaving the room.
+        [Fact]
+        public void RoomMatrixHoldsEachRoomsCouplingPerKelvin()
+        {
+            IView view;
+            PsiDetailElement detail = Wall(out view);
+            foreach (var boundary in detail.GetBoundaryElements())
+                boundary.BoundProps.RoomNumber = boundary.Polygon.Points[0].x < 0.15 ? 1 : 2;
+            L2DRoomMatrix matrix = detail.PsiProps.RoomMatrix;
+            matrix.RoomList.Clear();
+            L2DRoomData room1 = new L2DRoomData { RoomID = 1 };
+            room1.NeigIdList.Add(-1);
+            room1.NeigIdList.Add(2);
+            L2DRoomData room2 = new L2DRoomData { RoomID = 2 };
+            room2.NeigIdList.Add(1);
+            room2.NeigIdList.Add(-1);
+            matrix.RoomList.Add(room1);
+            matrix.RoomList.Add(room2);
+            detail.PsiProps.CalcType = ePsiThermTypeOfCalculation.psiValue;
+            detail.PsiProps.CalcWithMultiTemp = true;
+            detail.PsiProps.CalcWithFemCalculation = true;
+            detail.ExternCalc(view, false);
+
+            Assert.True(detail.IsCalculated());
+            foreach (L2DRoomData room in matrix.RoomList)
+            {
+                Assert.Equal(-1.0 / 2.37, room.HeatFlowList[0], 4);
+                Assert.Equal(-1.0 / 2.37, room.HeatFlowList[1], 4);
+                Assert.NotNull(room.FemPlot);
+            }
+            // The boundaries keep their own temperatures.
+            Assert.Equal(20.0, detail.Mesh.Boundaries.Max(line => line.M), 6);
+        }
+    }
+}
