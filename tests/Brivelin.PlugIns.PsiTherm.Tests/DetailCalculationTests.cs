@@ -187,5 +187,48 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             // The boundaries keep their own temperatures.
             Assert.Equal(20.0, detail.Mesh.Boundaries.Max(line => line.M), 6);
         }
+
+        static T Find<T>(System.Windows.Forms.Control parent) where T : System.Windows.Forms.Control
+        {
+            foreach (System.Windows.Forms.Control child in parent.Controls)
+            {
+                T found = child as T ?? Find<T>(child);
+                if (found != null)
+                    return found;
+            }
+            return null;
+        }
+
+        // The multi-temperature dialog on the wall: its room pair page takes the rooms of the boundaries (under Mono
+        // that page's grid never finished building: the cell indexer there inserts a cell), and after the calculation
+        // its matrix page lists each room's coupling as the matrix keeps it.
+        [Fact]
+        public void MatrixDialogListsTheRoomsCouplings()
+        {
+            IView view;
+            PsiDetailElement detail = Wall(out view);
+            foreach (var boundary in detail.GetBoundaryElements())
+                boundary.BoundProps.RoomNumber = boundary.Polygon.Points[0].x < 0.15 ? 1 : 2;
+            detail.PsiProps.CalcType = ePsiThermTypeOfCalculation.psiValue;
+            detail.PsiProps.CalcWithMultiTemp = true;
+            using (FormModL2L dialog = new FormModL2L(detail, view))
+            {
+                dialog.Show();
+                L2DRoomMatrix matrix = detail.PsiProps.RoomMatrix;
+                Assert.Equal(new[] { 1, 2 }, matrix.RoomList.Select(room => room.RoomID));
+                foreach (L2DRoomData room in matrix.RoomList)
+                    foreach (L2DRoomData other in matrix.RoomList)
+                        room.NeigIdList.Add(other == room ? -1 : other.RoomID);
+                detail.PsiProps.CalcWithFemCalculation = true;
+                detail.ExternCalc(view, false);
+
+                CalcL2DMatrixCrtl matrixPage = Find<CalcL2DMatrixCrtl>(dialog);
+                matrixPage.UpdateDialogData(false);
+                System.Windows.Forms.DataGridView grid = Find<System.Windows.Forms.DataGridView>(matrixPage);
+                Assert.Equal("1", grid.Rows[0].Cells[0].Value);
+                Assert.Equal((-1.0 / 2.37).ToString("F4"), grid.Rows[0].Cells[2].Value);
+                Assert.Equal((-1.0 / 2.37).ToString("F4"), grid.Rows[1].Cells[1].Value);
+            }
+        }
     }
 }
