@@ -230,5 +230,26 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
                 Assert.Equal((-1.0 / 2.37).ToString("F4"), grid.Rows[1].Cells[1].Value);
             }
         }
+
+        // The XML report written when saving (WriteXmlOutput over the document's details): the calculated wall with
+        // its results and the pictures file beside it (a result element named with '%' once failed every detail).
+        [Fact]
+        public void XmlReportHoldsTheCalculatedWall()
+        {
+            IView view;
+            PsiDetailElement detail = Wall(out view);
+            detail.PsiProps.CalcType = ePsiThermTypeOfCalculation.psiValue;
+            detail.PsiProps.CalcWithFemCalculation = true;
+            detail.ExternCalc(view, false);
+            string file = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "PsiThermReportTest.xml");
+            Assert.True(new global::PsiMain.Printout.WriteXmlOutput(detail.Document).TransferToXmlFile(file));
+
+            System.Xml.XmlDocument xml = new System.Xml.XmlDocument();
+            xml.Load(file);
+            System.Xml.XmlNode flow = xml.SelectSingleNode("/XmlProtocol/PsiDetail/PsiThermItem/ResultsPsiValue/TotalHeatFlowBase");
+            Assert.NotNull(flow);
+            Assert.Equal(25.0 / 2.37, double.Parse(flow.InnerText, System.Globalization.CultureInfo.InvariantCulture), 2);
+            Assert.True(new System.IO.FileInfo(file + ".imgRes").Length > 0);
+        }
     }
 }

@@ -752,7 +752,9 @@ namespace PsiMain.Printout
         /// </summary>
         private XmlNode CreateTextXmlNode(XmlNode parentXmlElem, string elemName, string value)
         {
-            XmlNode oneNode = XmlDoc.CreateElement(elemName); // Vordefinition
+            // A name no XML element may carry ("Convergenz_in_%") is written in XML's own escaped
+            // form (XmlConvert.DecodeName gives it back); unescaped it failed every detail.
+            XmlNode oneNode = XmlDoc.CreateElement(XmlConvert.EncodeLocalName(elemName)); // Vordefinition
             XmlNode rootNode1 = parentXmlElem.AppendChild(oneNode);
             if (value != null)
             {
