@@ -258,6 +258,12 @@ namespace Brivelin.CyApp
                     if (this.au == null) return false;
                     _item = this.au.GetByKey(key) as PlugInMenuEntry;
                 }
+                else if (_ownerMenu.Key == MR.L(6296))
+                {
+                    // the Help menu: the plug-ins' help entries, kept in ay
+                    if (this.ay == null) return false;
+                    _item = this.ay.GetByKey(key) as PlugInMenuEntry;
+                }
                 // The click counts as handled only when the entry has an event handler. An unknown
                 // key or a missing collection returns false.
                 if (_item != null)

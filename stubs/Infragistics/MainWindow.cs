@@ -189,7 +189,7 @@ namespace Infragistics.Win.UltraWinToolbars
         public bool IsUpdating { get { return updating > 0; } }
         public void BeginUpdate() { updating++; }
         public void EndUpdate() { if (updating > 0 && --updating == 0) RequestRefresh(); }
-        /// <summary>The tool last clicked or changed.</summary>
+        /// <summary>The tool last clicked, changed or right-clicked.</summary>
         public ToolBase ActiveTool { get; private set; }
         public event ToolEventHandler ToolValueChanged;
         public event BeforeToolbarListDropdownEventHandler BeforeToolbarListDropdown;
@@ -200,6 +200,15 @@ namespace Infragistics.Win.UltraWinToolbars
             if (!EventManager.IsEnabled(ToolbarEventIds.ToolValueChanged)) return;
             ActiveTool = Tools[tool.Key] ?? tool;
             ToolValueChanged?.Invoke(this, new ToolEventArgs(ActiveTool));
+        }
+
+        /// <summary>A right click on a toolbar: the tool under the mouse is the active one; the toolbar list
+        /// (customizing) that would follow an uncancelled event is not shown.</summary>
+        internal void OnBeforeToolbarListDropdown(ToolBase tool)
+        {
+            if (!EventManager.IsEnabled(ToolbarEventIds.BeforeToolbarListDropdown)) return;
+            ActiveTool = tool;
+            BeforeToolbarListDropdown?.Invoke(this, new BeforeToolbarListDropdownEventArgs());
         }
     }
 }

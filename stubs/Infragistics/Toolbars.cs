@@ -472,7 +472,10 @@ namespace Infragistics.Win.UltraWinToolbars
                     if (!shared.Visible || t.InstanceProps.Visible == DefaultableBoolean.False) continue;
                     if (t.InstanceProps.IsFirstInGroup && strip.Items.Count > 0 && !(strip.Items[strip.Items.Count - 1] is ToolStripSeparator))
                         strip.Items.Add(new ToolStripSeparator());
-                    strip.Items.Add(BuildItem(t, shared));
+                    var item = BuildItem(t, shared);
+                    var tool = manager.Tools[t.Key] ?? t;
+                    item.MouseUp += (s, e) => { if (e.Button == MouseButtons.Right) manager.OnBeforeToolbarListDropdown(tool); };	// a right click on a tool
+                    strip.Items.Add(item);
                 }
             }
             int height = 0;
