@@ -898,6 +898,8 @@ namespace Brivelin.CyCore
 				DrawLicenceInfo(e);
 
 				bool cancelled = false;
+				// Mono's preview control leaves its own controller on the document: this page's print goes on with the one it began with
+				PrintController printController = Application.MDIParent.PrintDocument.PrintController;
 				try
 				{
 					// The preview renders the same print document, which calls back into this
@@ -917,6 +919,7 @@ namespace Brivelin.CyCore
 					// The flag is reset in finally so that a failing preview cannot leave later
 					// prints stuck in the preview branch.
 					_isInPrintPreview = false;
+					Application.MDIParent.PrintDocument.PrintController = printController;
 				}
 
 				if (!cancelled)
