@@ -193,6 +193,7 @@ namespace Brivelin.CyCore
             if (pageSettings == null) return;
 
 			RectangleF printableArea = pageSettings.PrintableArea;
+			if (printableArea.IsEmpty) printableArea = pageSettings.Bounds;	// Mono reports no printable area: the whole page
 			// Some drivers report PrintableArea in portrait even when landscape is selected, so
 			// width and height are swapped to match the orientation.
 			if(pageSettings.Landscape && printableArea.Width < printableArea.Height)
@@ -788,6 +789,7 @@ namespace Brivelin.CyCore
 				int dpiX = (int)e.Graphics.DpiX;
 				int dpiY = (int)e.Graphics.DpiY;
 				RectangleF printableArea = e.PageSettings.PrintableArea;
+				if (printableArea.IsEmpty) printableArea = e.PageSettings.Bounds;	// Mono reports no printable area: the whole page
 				if (e.PageSettings.Landscape && printableArea.Width < printableArea.Height)
 				{
 					float buf = printableArea.Width;
