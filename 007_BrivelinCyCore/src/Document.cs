@@ -2301,7 +2301,7 @@ namespace Brivelin.CyCore
         {
             if (this.selectedObjects.Count > 0)
             {
-                if (!this.OnCallTransformTool(new TransformEventArgs(TransformEventArgs.eTransformtype.translation_global, activeView, Brivelin.CyMath.Util.AxisType.Vector, withReferencePoint, null, activeView.Document.SelectedObjects)))
+                if (!this.OnCallTransformTool(new TransformEventArgs(TransformEventArgs.eTransformtype.mirror, activeView, Brivelin.CyMath.Util.AxisType.Vector, withReferencePoint, null, activeView.Document.SelectedObjects)))
                 {
                     Brivelin.CyCore.Tools.Tool tool = null;
                     ToolMirrow.eAxis axis2 = ToolMirrow.eAxis.y;

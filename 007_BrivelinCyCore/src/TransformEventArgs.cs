@@ -16,6 +16,7 @@ namespace Brivelin.CyCore
 			rotate_global,
 			translation_local,
 			rotate_local,
+			mirror,
 			// names of another version 010 uses
 			Move = translation_global
 		}

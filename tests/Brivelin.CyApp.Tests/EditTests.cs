@@ -139,5 +139,33 @@ namespace Brivelin.CyApp.Tests
             Assert.Contains(Brivelin.CyCore.ResourceHelper.GetString("String.CyCore.Editing.Wizards.SelectWizard.SelectObject"), app.Boxes.Texts);
             Assert.True(Application.DocManager.CloseDocument(null, doc));
         }
+
+        [Fact]
+        public void MirrorIsNoMoveForAHandlerThatTakesMoves()
+        {
+            IView view;
+            Document doc = NewDocument(out view);
+            BaseLine line = Line(doc, view, 0);
+            doc.SelectObject(line, true);
+            // a plug-in's transform handler that takes the moves over, as 010's does
+            TransformEventHandler takesMoves = (sender, e) => e.Type == TransformEventArgs.eTransformtype.Move;
+            Document.CallTransformTool += takesMoves;
+            try
+            {
+                app.Click(AppFixture.Key(7421));
+            }
+            finally
+            {
+                Document.CallTransformTool -= takesMoves;
+            }
+            var mirror = Assert.IsType<Brivelin.CyCore.Tools.ToolMirrow>(doc.ToolStack.Peek());
+            app.Boxes.Answer = System.Windows.Forms.DialogResult.No;
+            mirror.CurrentTransferPoint = new Vector3(0, 10, 0);
+            mirror.TransferPoint();
+            Assert.Equal(20, line.StartPoint.y, 6);
+            Assert.Equal(16, line.EndPoint.y, 6);
+            doc.ToolStack.AbortAllTools();
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
+        }
     }
 }
