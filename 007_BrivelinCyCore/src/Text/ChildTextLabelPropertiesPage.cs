@@ -34,6 +34,11 @@ namespace Brivelin.CyCore.Text
 		private LinePropertiesPreview linePropertiesPreview;
 		private System.ComponentModel.Container components = null;
 
+		public ChildTextLabelPropertiesPage()
+		{
+			InitializeComponent();
+		}
+
 		protected override void Dispose(bool disposing)
 		{
 			if (disposing)

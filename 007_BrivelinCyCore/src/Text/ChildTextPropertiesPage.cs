@@ -19,6 +19,11 @@ namespace Brivelin.CyCore.Text
 		private CheckBox checkBoxAutoText;
 		private Container components = null;
 
+		public ChildTextPropertiesPage()
+		{
+			InitializeComponent();
+		}
+
 		/// <summary>
 		/// Disposes the designer container before the base releases the controls.
 		/// </summary>

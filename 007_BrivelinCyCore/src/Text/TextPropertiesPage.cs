@@ -16,6 +16,11 @@ namespace Brivelin.CyCore.Text
 		private RichTextEdit richTextEdit;
 		private Container components = null;
 
+		public TextPropertiesPage()
+		{
+			InitializeComponent();
+		}
+
 		protected override void Dispose(bool disposing)
 		{
 			if (disposing)
