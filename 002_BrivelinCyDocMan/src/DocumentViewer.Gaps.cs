@@ -221,8 +221,7 @@ namespace Brivelin.CyDocMan
 
 		private void CheckViewNode(ViewMan viewMan, UltraTreeNode node, bool on)
 		{
-			BFoil foil = node?.Tag as BFoil;
-			if (foil != null) SelectTheme(foil, viewMan, on);
+			if (node != null) OnNodeCheckStateChanged_BView(viewMan, node, on);
 		}
 
 		private void ShowScopeNode(UltraTreeNode node, bool show)
@@ -253,8 +252,7 @@ namespace Brivelin.CyDocMan
 		private void Node_Checked(object sender, NodeEventArgs e)
 		{
 			if (l || m_loopGuard) return;
-			ViewMan viewMan = Application.ActiveView?.ViewMap?.ViewMan;
-			if (viewMan != null) CheckViewNode(viewMan, e.TreeNode, e.TreeNode.CheckedState == CheckState.Checked);
+			RaiseBeforeCheck(sender, e);
 		}
 
 		private void Tree_DoubleClick(object sender, EventArgs e)

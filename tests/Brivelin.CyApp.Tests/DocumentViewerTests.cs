@@ -35,5 +35,27 @@ namespace Brivelin.CyApp.Tests
             Assert.Equal(doc.Views.Cast<object>(), views.Nodes.Cast<UltraTreeNode>().Select(n => n.Tag));
             Assert.True(Application.DocManager.CloseDocument(null, doc));
         }
+
+        [Fact]
+        public void UncheckingTheBuildingHidesItsStoreysFoilInTheActiveView()
+        {
+            app.Click(AppFixture.Key(6048));
+            Document doc = (Document)Application.DocList[Application.DocList.Count - 1];
+            object viewer = Field(Field(app.Main, "mDrawManager"), "documentViewer");
+            var tree = (UltraTree)Field(viewer, "ultraTree1");
+            UltraTreeNode building = tree.Nodes.Cast<UltraTreeNode>().Single(n => n.Tag == doc)
+                .Nodes.Cast<UltraTreeNode>().First(n => n.Tag is Brivelin.CyAEC.Model.BBuilding);
+            BFoil foil = ((Brivelin.CyAEC.Model.BBuilding)building.Tag).CurrentStory.CurrentFoil;
+            Visibility visibility = Application.ActiveView.ViewMap.ViewMan.ViewVisibilities;
+            Assert.True(visibility.IsFoilVisible(foil));
+
+            building.CheckedState = System.Windows.Forms.CheckState.Unchecked;
+            AppFixture.Pump();
+            Assert.False(visibility.IsFoilVisible(foil));
+            building.CheckedState = System.Windows.Forms.CheckState.Checked;
+            AppFixture.Pump();
+            Assert.True(visibility.IsFoilVisible(foil));
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
+        }
     }
 }
