@@ -108,7 +108,7 @@ namespace Brivelin.PlugIns.PsiTherm
                 if (isGenerator)
                 {
                     detail.PsiProps.CalcWithFemCalculation = false;
-                    detail.YL(iv, isBHKW);
+                    detail.ExternCalc(iv, isBHKW);
                 }
                 else
                 {
@@ -125,7 +125,7 @@ namespace Brivelin.PlugIns.PsiTherm
 
                             if (!detail.PsiProps.CalcWithMultiTemp)
                             {
-                                detail.YL(iv, isBHKW);
+                                detail.ExternCalc(iv, isBHKW);
                             }
                             else
                             {
@@ -138,7 +138,7 @@ namespace Brivelin.PlugIns.PsiTherm
                                 }
                                 // In multi-temperature mode the dialog runs the calculation
                                 // itself. YL is not called on this path.
-                                MultiTempCrtlDlg dlg = new MultiTempCrtlDlg(detail, iv);
+                                FormModL2L dlg = new FormModL2L(detail, iv);
 
                                 if (dlg.ShowDialog() != DialogResult.OK)
                                     break;
@@ -153,14 +153,14 @@ namespace Brivelin.PlugIns.PsiTherm
                                 break;
                             }
 
-                            SoleCalcWallCrtlDlg soleCtrl = new SoleCalcWallCrtlDlg(detail, iv);
+                            ObjectsProperties.PsiThermDialog soleCtrl = new ObjectsProperties.PsiThermDialog(detail, iv);
 
                             // The dialog result is ignored. The display elements below are created
                             // either way.
                             if (soleCtrl.ShowDialog() != DialogResult.OK) {}
                             break;
                         case ePsiThermTypeOfCalculation.fValue:
-                            detail.YL(iv, isBHKW);
+                            detail.ExternCalc(iv, isBHKW);
                             break;
 
                         default:
@@ -258,7 +258,7 @@ namespace Brivelin.PlugIns.PsiTherm
                 #region Temp-Label
                 // Temperature labels are refreshed on the detail's foil after the display elements
                 // exist.
-                TemperatureLabel.YL(detail.Document, detail.Foil.BaseObjectList);
+                TemperatureLabel.OwnTextLabelValues(detail.Document, detail.Foil.BaseObjectList);
                 #endregion // Temp-Label
 
                 // The generator path switches the drawing to FEM elements only and hides the
@@ -267,7 +267,7 @@ namespace Brivelin.PlugIns.PsiTherm
                     PsiDetailElement.UpdateDrawing(Application.ActiveView, detail.PsiProps);
                 else
                 {
-                    detail.PsiProps.SetDrawingElementsModus((int)ePsiThermElementsModus.ModusFEMElements);
+                    detail.PsiProps.SetDrawingElementsModus((int)ePsiThermDrawElementModus.FEM_Mesh);
                     detail.PsiProps.DrawFEMElements = true;
                     detail.PsiProps.DrawBoundary = false;
                     detail.PsiProps.DrawUValueSectionElements = false;
@@ -353,9 +353,9 @@ namespace Brivelin.PlugIns.PsiTherm
 
 								// IL runs before aqx, then the drawing is refreshed to show the
 								// new state.
-								pde.IL();
+								pde.EraseCalculationResults();
 
-                                pde.aqx(pive);
+                                pde.PrepareMesh(pive);
 
 								// Darstellung neu
 								PsiDetailElement.UpdateDrawing(pive, pdp);
@@ -378,11 +378,11 @@ namespace Brivelin.PlugIns.PsiTherm
 								PsiDetailElement detail = PsiDetailElement.Find(ptmc.TheViewRef.ViewMap.ViewFoil.BaseObjectList);
 
 								// UV-Wert
-								if (detail.Mesh is UValueSectionFvmCalc)
+								if (detail.Mesh is A.ConductionTask)
 								{
 									IFvmHeat2D cond = detail.FvmHeat2D;
 									if (cond == null)
-										cond = detail.aqr();
+										cond = detail.CreateFvmHeat2D();
 
 									if (cond != null)
 									{
@@ -405,7 +405,7 @@ namespace Brivelin.PlugIns.PsiTherm
 									// Psi
 									HeatConduction2D cond = detail.FemHeat2D;
 									if (cond == null)
-										cond = detail.aqs();
+										cond = detail.CreateHeatConduction2D();
 
 									if (cond != null)
 									{
@@ -466,7 +466,7 @@ namespace Brivelin.PlugIns.PsiTherm
                                 PsiDetailElement detail = PsiDetailElement.Find(pmc.TheViewRef.ViewMap.ViewFoil.BaseObjectList);
                                 if (detail != null)
                                 {
-                                    detail.NL();
+                                    detail.CalcIsotherms();
 
                                     // Darstellung neu
                                     PsiDetailElement.UpdateDrawing(pmc.TheViewRef, detail.PsiProps);
@@ -490,7 +490,7 @@ namespace Brivelin.PlugIns.PsiTherm
 
 								if (detail != null)
 								{
-									detail.OL();
+									detail.CalcHeatFlowVectors();
                                     PsiDetailElement.UpdateDrawing(pmc.TheViewRef, detail.PsiProps);
 								}
 							}

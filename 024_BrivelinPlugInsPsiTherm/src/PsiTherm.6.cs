@@ -242,7 +242,7 @@ namespace Brivelin.PlugIns.PsiTherm
 					{
 						if (activeView.Document!=null)
 						{
-							Tool newTool = new ToolHeatSourceArrow(	activeView.Document,activeView.ActiveFoil,
+							Tool newTool = new ToolHeatSource(	activeView.Document,activeView.ActiveFoil,
 								ResourceHelper.GetString(A.TF.L(9393)));
 							activeView.Document.ToolStack.Push(newTool,true);
 						}
@@ -589,7 +589,7 @@ namespace Brivelin.PlugIns.PsiTherm
 
 		public void ActivateCatalogPage()
 		{
-			activateCatalogPage();
+			CyCore.Application.MDIParent.ShowCatalogPage();
 		}
 
 		/// <summary>
@@ -600,10 +600,10 @@ namespace Brivelin.PlugIns.PsiTherm
 		{
 
 			bool retVal;
-			retVal = example_calculate(activeView,false,showResults);
+			retVal = Calculate(activeView,false,showResults);
 			if(retVal)
 			{
-				activateCatalogPage();
+				CyCore.Application.MDIParent.ShowCatalogPage();
 			}
 			return retVal;
 		}
@@ -637,7 +637,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				ProjectStartCategorie start = new ProjectStartCategorie(ResourceHelper.GetString(A.TF.L(6482)),scale,true);
 				// The scale handler must be attached before NewDocument, which raises the start
 				// event.
-				start.projectStartCategorieEventHandler+=new ProjectStartCategorieEventHandler(this.ProjectStartCategorieScale);
+				start.projectStartCategorieEventHandler+=new ProjectStartCategorieEventHandler(this.StartPsiTherm);
 
 				CyCore.Application.DocManager.NewDocument(true,start);
 				// NewDocument makes the new view active, so the active view is read only after it.
@@ -655,7 +655,7 @@ namespace Brivelin.PlugIns.PsiTherm
 			{
 				BaseObjectCollList list = new BaseObjectCollList();
 				BaseObjectCollList lineList = new BaseObjectCollList();
-				PsiDetailElement.GetBoundaryListAndLineCollList(((BGroup)((BaseObject)detailElement).Foil).BaseObjectList,
+				PsiDetailElement.SplitObjects(((BGroup)((BaseObject)detailElement).Foil).BaseObjectList,
 					list,lineList);
 				// Either boundary polygons or plain lines count as existing geometry.
 				bHasGeometry  = ((list.Count>0)||(lineList.Count>0));
@@ -663,7 +663,7 @@ namespace Brivelin.PlugIns.PsiTherm
 			if(bHasGeometry)//detail
 			{
 				string detailName = ResourceHelper.GetString(A.TF.L(7265));
-				IView newView = button_createNewDetailFromSuperElem(v,detailName,false);
+				IView newView = CopyView(v,detailName,false);
 				ViewManGraphics vm = newView.ViewMap.ViewMan as ViewManGraphics;
 				if(vm!=null)
 				{

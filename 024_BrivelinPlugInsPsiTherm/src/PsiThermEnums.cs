@@ -4,6 +4,11 @@ namespace Brivelin.PlugIns.PsiTherm
   public enum ePsiThermDrawElementModus
   {
     FEM_Mesh = 0,
+    // names of another version the L2D pages use: 1 the detail box with the super elements drawn
+    // schematically, 3 the model with its fill elements
+    OnePictureForAllSuperElements = 1,
+    L2DMatrixCalculation = 1,
+    RoomAreaAndAllSupplements = 3,
   }
 
   /// <summary>
@@ -79,5 +84,31 @@ namespace Brivelin.PlugIns.PsiTherm
     automatic = 0,
     din4108 = 1,
     freeDefination = 2,
+  }
+}
+
+namespace Brivelin.PlugIns.PsiTherm
+{
+  /// <summary>The sub-types the boundary default styles are registered under: the boundary tools' drawing modes.</summary>
+  public enum BoundaryKind
+  {
+    BOUNDARY_INSIDE = DRAWING_MODE.DEFAULTMODE,
+    BOUNDARY_OUTSIDE = DRAWING_MODE.DEFAULTMODE_EXTERN,
+    BOUNDARY_FREE = DRAWING_MODE.DEFAULTMODE_FREE,
+  }
+
+  /// <summary>The sub-type the plug-in's default properties are registered and looked up under.</summary>
+  internal static class ePropertiesModification
+  {
+    internal const int Show = 0;
+  }
+}
+
+namespace Brivelin.PlugIns.PsiTherm
+{
+  /// <summary>The licensed features of the plug-in (PsiTherm.LicensedFeatures): one bit each.</summary>
+  public enum eLicenseFeature : ulong
+  {
+    feature1 = 1,
   }
 }
