@@ -37,6 +37,7 @@ namespace Brivelin.CyCore.Text
 		public ChildTextLabelPropertiesPage()
 		{
 			InitializeComponent();
+			comboBoxStyle.InitializeContent();
 		}
 
 		protected override void Dispose(bool disposing)
