@@ -73,6 +73,8 @@ namespace Brivelin.CyApp
                 {
                     this.m_popupMenuTool.SharedProps.AppearancesSmall.Appearance.Image = _tool.SharedProps.AppearancesSmall.Appearance.Image;
                     this.m_popupMenuTool.SharedProps.Caption = _tool.SharedProps.Caption;
+                    // the picked category is the checked one of the menu (its tools answer the clicks below)
+                    ExecuteItemClick(_tool, this.m_ultraToolbarMenus, false);
                     List<KeyValuePair<ToolBase, ToolsData>> _handlers = null;
                     // Lookups compare tool keys, not references, so a tool instance other than the
                     // one stored as the dictionary key still matches.

@@ -34,8 +34,9 @@ namespace Brivelin.AECPlus.Tools
 		/// The type list is copied, so later changes to the caller's list have no effect here. A
 		/// null list means every AECNcNodeElement may be picked.
 		/// </summary>
+		// Nestable: pushed on the tool that takes its picks (LeaveObject); 007's stack aborts every tool below an Exclusive one
 		public ToolNestable(Brivelin.CyCore.Document doc, BFoil foil, string undoText, Brivelin.CyCore.Cursors.Cursor cursor, TypeList SelObjTypeList)
-			: base(doc, foil, undoText, cursor, Tool.ExclusiveMode.Exclusive)
+			: base(doc, foil, undoText, cursor, Tool.ExclusiveMode.Nestable)
 		{
 			if (SelObjTypeList != null)
 			{
