@@ -22,6 +22,13 @@ namespace Brivelin.PlugIns.Graphics2D
 		public Filled2DPropertyPage()
 		{
 		    InitializeComponent();
+
+			// edits reach the data (Changed), so OK writes them back, as the point page's colour does
+			this.fillProps.PropertiesChanged += new PropertiesChangedEventHandler(this.OnFillParamChanged);
+			this.lineProps.PropertiesChanged += new PropertiesChangedEventHandler(this.OnLineParamChanged);
+			this.sizeWidth.ValueChanged += new EventHandler(this.OnNonVisualParamChanged);
+			this.sizeHeight.ValueChanged += new EventHandler(this.OnNonVisualParamChanged);
+			this.sizeAngle.ValueChanged += new EventHandler(this.OnNonVisualParamChanged);
 		}
 
 		protected override void Dispose(bool disposing)

@@ -16,6 +16,14 @@ namespace Brivelin.PlugIns.Graphics2D
         public Image2DPropertyPage()
         {
             InitializeComponent();
+
+            // edits reach the data (Changed), so OK writes them back, as the point page's colour does
+            this.LinePreview.PropertiesChanged += new PropertiesChangedEventHandler(this.OnLinePreviewChanged);
+            this.FillPreview.PropertiesChanged += new PropertiesChangedEventHandler(this.OnFillPreviewChanged);
+            this.NumFieldWidth.ValueChanged += new EventHandler(this.OnNonVisualParamChanged);
+            this.NumFieldHeight.ValueChanged += new EventHandler(this.OnNonVisualParamChanged);
+            this.NumFieldAngle.ValueChanged += new EventHandler(this.OnNonVisualParamChanged);
+            this.KeepAspectRatioCheckBox.CheckedChanged += new EventHandler(this.OnNonVisualParamChanged);
         }
 
         private System.Windows.Forms.GroupBox LineProperties;

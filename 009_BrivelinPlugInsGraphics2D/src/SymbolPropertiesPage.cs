@@ -21,6 +21,12 @@ namespace Brivelin.PlugIns.Graphics2D
         public SymbolPropertiesPage()
         {
             InitializeComponent();
+
+            // edits reach the data (Changed), so OK writes them back, as the point page's colour does
+            this.numericEditorWidth.ValueChanged += new EventHandler(this.OnNonVisualParamChanged);
+            this.numericEditorHeight.ValueChanged += new EventHandler(this.OnNonVisualParamChanged);
+            this.numericEditorAngle.ValueChanged += new EventHandler(this.OnNonVisualParamChanged);
+            this.checkBoxSymbolRatio.CheckedChanged += new EventHandler(this.OnNonVisualParamChanged);
         }
 
 		//******
