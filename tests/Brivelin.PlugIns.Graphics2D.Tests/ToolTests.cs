@@ -164,6 +164,31 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             Assert.Equal(3, poly.Polygon.PointCount);
         }
 
+        /// <summary>The wind arrow (line separation) from the modification toolbar: the lines picked first are cut where the
+        /// lines picked next cross them. Its pick tools are pushed on the separation tool and hand their picks to it.</summary>
+        [Fact]
+        public void TheWindArrowCutsTheFirstPickedLineWhereTheSecondCrossesIt()
+        {
+            Document doc = NewDocument();
+            Feed(doc, new LineTool(doc, doc.Views[0].ActiveFoil, "Line", null, Tool.ExclusiveMode.Exclusive), new Vector3(0, 0, 0), new Vector3(4, 0, 0));
+            Feed(doc, new LineTool(doc, doc.Views[0].ActiveFoil, "Line", null, Tool.ExclusiveMode.Exclusive), new Vector3(1, -1, 0), new Vector3(1, 1, 0));
+            BaseLine[] lines = ObjectsOf<BaseLine>(doc);
+            BaseLine cut = lines.Single(l => l.EndPoint.x == 4.0);
+            typeof(Graphics2D).GetMethod("AddLineElementToolMenuClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(new Graphics2D(), new object[] { doc.Views[0], System.Guid.Empty });
+
+            Tools.ToolLineSelect pick = (Tools.ToolLineSelect)doc.ToolStack.Peek();
+            pick.selectedObj.Add(cut);
+            pick.Menu_LineSelectionEnd(null, System.EventArgs.Empty);
+            Tools.ToolLineSelectTargetObjs target = Assert.IsType<Tools.ToolLineSelectTargetObjs>(doc.ToolStack.Peek());
+            target.selectedObj.Add(lines.Single(l => l != cut));
+            target.Menu_LineSelectionEnd(null, System.EventArgs.Empty);
+
+            BaseLine[] pieces = doc.DocumentGroup.BaseObjectList.Cast<BFoil>().Concat(doc.Views.Cast<IView>().Select(v => (BFoil)v.ViewMap.ViewFoil))
+                .SelectMany(f => f.BaseObjectList.Cast<object>()).OfType<BaseLine>().Where(l => l.StartPoint.y == 0 && l.EndPoint.y == 0).Distinct().ToArray();
+            Assert.Equal(new[] { 0.0, 1.0 }, pieces.Select(l => l.StartPoint.x).OrderBy(x => x).ToArray());
+            Assert.Equal(new[] { 1.0, 4.0 }, pieces.Select(l => l.EndPoint.x).OrderBy(x => x).ToArray());
+        }
+
         /// <summary>The 2D graphics project start makes a view that draws into its own view foil; a line drawn there is
         /// shown in that view.</summary>
         [Fact]
