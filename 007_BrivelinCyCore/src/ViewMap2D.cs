@@ -193,6 +193,7 @@ namespace Brivelin.CyCore
             if (pageSettings == null) return;
 
 			RectangleF printableArea = pageSettings.PrintableArea;
+			if (printableArea.IsEmpty) printableArea = pageSettings.Bounds;	// Mono reports no printable area: the whole page
 			// Some drivers report PrintableArea in portrait even when landscape is selected, so
 			// width and height are swapped to match the orientation.
 			if(pageSettings.Landscape && printableArea.Width < printableArea.Height)
@@ -788,6 +789,7 @@ namespace Brivelin.CyCore
 				int dpiX = (int)e.Graphics.DpiX;
 				int dpiY = (int)e.Graphics.DpiY;
 				RectangleF printableArea = e.PageSettings.PrintableArea;
+				if (printableArea.IsEmpty) printableArea = e.PageSettings.Bounds;	// Mono reports no printable area: the whole page
 				if (e.PageSettings.Landscape && printableArea.Width < printableArea.Height)
 				{
 					float buf = printableArea.Width;
@@ -898,6 +900,8 @@ namespace Brivelin.CyCore
 				DrawLicenceInfo(e);
 
 				bool cancelled = false;
+				// Mono's preview control leaves its own controller on the document: this page's print goes on with the one it began with
+				PrintController printController = Application.MDIParent.PrintDocument.PrintController;
 				try
 				{
 					// The preview renders the same print document, which calls back into this
@@ -917,6 +921,7 @@ namespace Brivelin.CyCore
 					// The flag is reset in finally so that a failing preview cannot leave later
 					// prints stuck in the preview branch.
 					_isInPrintPreview = false;
+					Application.MDIParent.PrintDocument.PrintController = printController;
 				}
 
 				if (!cancelled)

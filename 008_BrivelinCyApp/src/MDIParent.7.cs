@@ -73,6 +73,8 @@ namespace Brivelin.CyApp
                 {
                     this.m_popupMenuTool.SharedProps.AppearancesSmall.Appearance.Image = _tool.SharedProps.AppearancesSmall.Appearance.Image;
                     this.m_popupMenuTool.SharedProps.Caption = _tool.SharedProps.Caption;
+                    // the picked category is the checked one of the menu (its tools answer the clicks below)
+                    ExecuteItemClick(_tool, this.m_ultraToolbarMenus, false);
                     List<KeyValuePair<ToolBase, ToolsData>> _handlers = null;
                     // Lookups compare tool keys, not references, so a tool instance other than the
                     // one stored as the dictionary key still matches.
@@ -257,6 +259,12 @@ namespace Brivelin.CyApp
                     // the File menu: the plug-ins' import entries, which AddPlugInMenuEntry keeps in au
                     if (this.au == null) return false;
                     _item = this.au.GetByKey(key) as PlugInMenuEntry;
+                }
+                else if (_ownerMenu.Key == MR.L(6296))
+                {
+                    // the Help menu: the plug-ins' help entries, kept in ay
+                    if (this.ay == null) return false;
+                    _item = this.ay.GetByKey(key) as PlugInMenuEntry;
                 }
                 // The click counts as handled only when the entry has an event handler. An unknown
                 // key or a missing collection returns false.

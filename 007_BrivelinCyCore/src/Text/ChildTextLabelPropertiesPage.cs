@@ -34,6 +34,12 @@ namespace Brivelin.CyCore.Text
 		private LinePropertiesPreview linePropertiesPreview;
 		private System.ComponentModel.Container components = null;
 
+		public ChildTextLabelPropertiesPage()
+		{
+			InitializeComponent();
+			comboBoxStyle.InitializeContent();
+		}
+
 		protected override void Dispose(bool disposing)
 		{
 			if (disposing)
