@@ -39,24 +39,24 @@ namespace Brivelin.PlugIns.PsiTherm
 			try
 			{
 				// Stored first so the static instance is set even if a later step throws.
-				PsiTherm.psiTherm = this;
+				PsiTherm.m_plugInInstance = this;
 
-				ai = Application.PlugInHost.GetPluginDataString(this);
+				m_strProfessionalization = Application.PlugInHost.GetPluginDataString(this);
 				// The plug-in data string is optional. Without it a built-in default is used. When
 				// present, it is upper-cased so the IndexOf checks below match regardless of the
 				// case it was stored in.
-				if(ai == null)
+				if(m_strProfessionalization == null)
 				{
-					ai = C3D.CS.CH(1);
+					m_strProfessionalization = C3D.CS.CH(1);
 				}
 				else
 				{
-					ai = ai.ToUpper();
+					m_strProfessionalization = m_strProfessionalization.ToUpper();
 				}
 
 				// This is a plain substring test, so the key may appear anywhere in the data
 				// string, not only as a whole token.
-				if(ai.IndexOf(C3D.CS.CH(4)) > -1)
+				if(m_strProfessionalization.IndexOf(C3D.CS.CH(4)) > -1)
 				{
 					this.m_bIsISO = true;
 				}
@@ -106,7 +106,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				if (!version.IsDemo)
 				{
 					// Check whether the Dongle was initialized (and retrieve the license data).
-					bool bInitSuccessful = SevLockHelper.InitializeAccess(C3D.CS.CH(635), MB);
+					bool bInitSuccessful = SevLockHelper.InitializeAccess(C3D.CS.CH(635), m_PW);
 					// The licence must be registered (1) and not expired (0). Anything else aborts
 					// Initialize before any tool, style or menu entry is registered.
 					if (SevLockApi.IsRegistered() != 1 || SevLockApi.HasExpired() != 0)
@@ -119,7 +119,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				// keeps whatever IsViewer the host set.
 				if (version.IsDemo)
 				{
-					if (ai.IndexOf(C3D.CS.CH(652)) > -1)
+					if (m_strProfessionalization.IndexOf(C3D.CS.CH(652)) > -1)
 					{
 						Application.Version.IsViewer = true;
 					}
@@ -143,20 +143,20 @@ namespace Brivelin.PlugIns.PsiTherm
 				const long MAX_ELEMENTS_WITH_CURVE = 25000; // max number of elements in model to choose curve function
 
 				// Only levels 0 and 2 to 5 set a limit. Level 1 and levels above 5 keep whatever
-				// maxCount already held.
+				// m_nMaxElementsInModel already held.
 				switch (m_nProfessionalization)
 				{
 					case 2L:
 					case 3L:
 					case 4L: 
 					{ 
-						maxCount = MAX_ELEMENTS_WITH_CURVE; 
+						m_nMaxElementsInModel = MAX_ELEMENTS_WITH_CURVE; 
 						break;
 					}
 					case 0L:
 					case 5L:
 					{ 
-						maxCount = MAX_ELEMENTS; 
+						m_nMaxElementsInModel = MAX_ELEMENTS; 
 						break;
 					}
 				}
@@ -169,7 +169,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				// Add PlugIn-Tools to new category
 				this.categoryToolsData = new CategoryToolsData(new Guid(C3D.CS.CH(694)));
 				this.categoryToolsData.CategoryPlugIn = this;
-				this.categoryToolsData.CategoryAndToolsImageList = plugInImages;
+				this.categoryToolsData.CategoryAndToolsImageList = m_plugInDetailsCategoryImageList;
 				this.categoryToolsData.CategoryImageIndex = imgIndexProjectionTB;
 				this.categoryToolsData.CategoryName = ResourceHelper.GetString(C3D.CS.CH(771));
 				this.categoryToolsData.CategoryToolTipText = this.categoryToolsData.CategoryName;
@@ -451,21 +451,21 @@ namespace Brivelin.PlugIns.PsiTherm
 				this.categoryToolsData.CategoryTools.Add(toolColorbar);
 
 				// Draw Colorbar
-				firstToolsData = new ToolsData(new Guid(C3D.CS.CH(3741)));
-				firstToolsData.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
-				firstToolsData.ToolName = ResourceHelper.GetString(C3D.CS.CH(3818));
-				firstToolsData.ToolTipText = firstToolsData.ToolName;
-				firstToolsData.ToolImageIndex = imgIndexColorbarTB;
-				firstToolsData.SubOrHowTools = new ToolsDataList();
-				firstToolsData.AttachToBaseObjectType(typeof(ColorBarElement), (int)DRAWING_MODE.DEFAULTMODE);
-				int iIndexDrawColorbar = toolColorbar.SubOrHowTools.Add(firstToolsData);
+				m_toolDrawColorbar = new ToolsData(new Guid(C3D.CS.CH(3741)));
+				m_toolDrawColorbar.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
+				m_toolDrawColorbar.ToolName = ResourceHelper.GetString(C3D.CS.CH(3818));
+				m_toolDrawColorbar.ToolTipText = m_toolDrawColorbar.ToolName;
+				m_toolDrawColorbar.ToolImageIndex = imgIndexColorbarTB;
+				m_toolDrawColorbar.SubOrHowTools = new ToolsDataList();
+				m_toolDrawColorbar.AttachToBaseObjectType(typeof(ColorBarElement), (int)DRAWING_MODE.DEFAULTMODE);
+				int iIndexDrawColorbar = toolColorbar.SubOrHowTools.Add(m_toolDrawColorbar);
 				ToolsData toolDrawColorbarText = new ToolsData(new Guid(C3D.CS.CH(3857)));
 				toolDrawColorbarText.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
 				toolDrawColorbarText.ToolName = ResourceHelper.GetString(C3D.CS.CH(3934));
 				toolDrawColorbarText.ToolTipText = toolDrawColorbarText.ToolName;
 				toolDrawColorbarText.ToolImageIndex = imgIndexColorbarTB;
 				toolDrawColorbarText.ToolClickHandler = new ToolClickEventHandler(button_drawTemperatureColorBar);
-				firstToolsData.SubOrHowTools.Add(toolDrawColorbarText);
+				m_toolDrawColorbar.SubOrHowTools.Add(toolDrawColorbarText);
 
 				// Editions 0, 4 and 5 keep the default colour bar toolbar. Every other level,
 				// including 1, 2, 3 and anything above 5, gets dropdowns.
@@ -479,27 +479,27 @@ namespace Brivelin.PlugIns.PsiTherm
 					{ 
 						toolColorbar.ToolBarSetting		= eToolBarSetting.dropdown;
 						toolDrawColorbarText.ToolBarSetting		= eToolBarSetting.dropdown;
-						firstToolsData.ToolBarSetting	= eToolBarSetting.dropdown;						
+						m_toolDrawColorbar.ToolBarSetting	= eToolBarSetting.dropdown;						
 						break;
 					}
 				}
 
 				// Draw Materiallegend
-				secondToolsData = new ToolsData(new Guid(C3D.CS.CH(3965)));
-				secondToolsData.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
-				secondToolsData.ToolName = ResourceHelper.GetString(C3D.CS.CH(4042));
-				secondToolsData.ToolTipText = secondToolsData.ToolName;
-				secondToolsData.ToolImageIndex = imgIndexMaterialLegend;
-				secondToolsData.SubOrHowTools = new ToolsDataList();
-				secondToolsData.AttachToBaseObjectType(typeof(MaterialLegendElement), (int)DRAWING_MODE.DEFAULTMODE);
-				int iIndexDrawMaterialLegend = toolColorbar.SubOrHowTools.Add(secondToolsData);
+				m_toolMaterialLegend = new ToolsData(new Guid(C3D.CS.CH(3965)));
+				m_toolMaterialLegend.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
+				m_toolMaterialLegend.ToolName = ResourceHelper.GetString(C3D.CS.CH(4042));
+				m_toolMaterialLegend.ToolTipText = m_toolMaterialLegend.ToolName;
+				m_toolMaterialLegend.ToolImageIndex = imgIndexMaterialLegend;
+				m_toolMaterialLegend.SubOrHowTools = new ToolsDataList();
+				m_toolMaterialLegend.AttachToBaseObjectType(typeof(MaterialLegendElement), (int)DRAWING_MODE.DEFAULTMODE);
+				int iIndexDrawMaterialLegend = toolColorbar.SubOrHowTools.Add(m_toolMaterialLegend);
 				ToolsData toolMaterialLegendText = new ToolsData(new Guid(C3D.CS.CH(4077)));
 				toolMaterialLegendText.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
 				toolMaterialLegendText.ToolName = ResourceHelper.GetString(C3D.CS.CH(4154));
-				toolMaterialLegendText.ToolTipText = secondToolsData.ToolName;
+				toolMaterialLegendText.ToolTipText = m_toolMaterialLegend.ToolName;
 				toolMaterialLegendText.ToolImageIndex = imgIndexMaterialLegend;
 				toolMaterialLegendText.ToolClickHandler = new ToolClickEventHandler(button_drawMaterialLegend);
-				int iIndexDrawMaterialLegendText = secondToolsData.SubOrHowTools.Add(toolMaterialLegendText);
+				int iIndexDrawMaterialLegendText = m_toolMaterialLegend.SubOrHowTools.Add(toolMaterialLegendText);
 
 				// The legends use a narrower exemption than the colour bar: only editions 0 and 5
 				// keep the default, so edition 4 gets dropdowns here.
@@ -510,28 +510,28 @@ namespace Brivelin.PlugIns.PsiTherm
 						break;
 					default:
 					{
-						secondToolsData.ToolBarSetting = eToolBarSetting.dropdown;
+						m_toolMaterialLegend.ToolBarSetting = eToolBarSetting.dropdown;
 						toolMaterialLegendText.ToolBarSetting = eToolBarSetting.dropdown;
 						break;
 					}
 				}
 
 				// Draw Boundarylegend
-				thirdToolsData = new ToolsData(new Guid(C3D.CS.CH(4207)));
-				thirdToolsData.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
-				thirdToolsData.ToolName = ResourceHelper.GetString(C3D.CS.CH(4284));
-				thirdToolsData.ToolTipText = thirdToolsData.ToolName;
-				thirdToolsData.ToolImageIndex = imgIndexBoundaryLegend;
-				thirdToolsData.SubOrHowTools = new ToolsDataList();
-				thirdToolsData.AttachToBaseObjectType(typeof(BoundaryLegendElement), (int)DRAWING_MODE.DEFAULTMODE);
-				int iIndexDrawBoundaryLegend = toolColorbar.SubOrHowTools.Add(thirdToolsData);
+				m_toolBoundaryLegend = new ToolsData(new Guid(C3D.CS.CH(4207)));
+				m_toolBoundaryLegend.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
+				m_toolBoundaryLegend.ToolName = ResourceHelper.GetString(C3D.CS.CH(4284));
+				m_toolBoundaryLegend.ToolTipText = m_toolBoundaryLegend.ToolName;
+				m_toolBoundaryLegend.ToolImageIndex = imgIndexBoundaryLegend;
+				m_toolBoundaryLegend.SubOrHowTools = new ToolsDataList();
+				m_toolBoundaryLegend.AttachToBaseObjectType(typeof(BoundaryLegendElement), (int)DRAWING_MODE.DEFAULTMODE);
+				int iIndexDrawBoundaryLegend = toolColorbar.SubOrHowTools.Add(m_toolBoundaryLegend);
 				ToolsData toolBoundaryLegendText = new ToolsData(new Guid(C3D.CS.CH(4319)));
 				toolBoundaryLegendText.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
 				toolBoundaryLegendText.ToolName = ResourceHelper.GetString(C3D.CS.CH(4396));
-				toolBoundaryLegendText.ToolTipText = thirdToolsData.ToolName;
+				toolBoundaryLegendText.ToolTipText = m_toolBoundaryLegend.ToolName;
 				toolBoundaryLegendText.ToolImageIndex = imgIndexBoundaryLegend;
 				toolBoundaryLegendText.ToolClickHandler = new ToolClickEventHandler(button_drawBoundaryLegend);
-				thirdToolsData.SubOrHowTools.Add(toolBoundaryLegendText);
+				m_toolBoundaryLegend.SubOrHowTools.Add(toolBoundaryLegendText);
 
 				switch (m_nProfessionalization)
 				{
@@ -540,7 +540,7 @@ namespace Brivelin.PlugIns.PsiTherm
 						break;
 					default:
 					{
-						thirdToolsData.ToolBarSetting = eToolBarSetting.dropdown;
+						m_toolBoundaryLegend.ToolBarSetting = eToolBarSetting.dropdown;
 						toolBoundaryLegendText.ToolBarSetting = eToolBarSetting.dropdown;
 						break;
 					}
@@ -559,7 +559,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				// with other Guids is created further down for the category. A ToolBarSetting
 				// applied to one set does not reach the other, which is why there are two matching
 				// switches.
-				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, plugInImages, toolRenderMesh);
+				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, m_plugInDetailsCategoryImageList, toolRenderMesh);
 
 				ToolsData toolRenderTemperatureMapMesh = new ToolsData(new Guid(C3D.CS.CH(4616)));
 				toolRenderTemperatureMapMesh.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -567,7 +567,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolRenderTemperatureMapMesh.ToolTipText = toolRenderTemperatureMapMesh.ToolName;
 				toolRenderTemperatureMapMesh.ToolImageIndex = imgIndexTemperaturePlot;
 				toolRenderTemperatureMapMesh.ToolClickHandler = new ToolClickEventHandler(RenderTemperatureMap);
-				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, plugInImages, toolRenderTemperatureMapMesh);
+				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, m_plugInDetailsCategoryImageList, toolRenderTemperatureMapMesh);
 
 				ToolsData toolRenderHeatflowColorbar = new ToolsData(new Guid(C3D.CS.CH(4734)));
 				toolRenderHeatflowColorbar.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -575,7 +575,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolRenderHeatflowColorbar.ToolTipText = toolRenderHeatflowColorbar.ToolName;
 				toolRenderHeatflowColorbar.ToolImageIndex = imgIndexHeatflowColorbar;
 				toolRenderHeatflowColorbar.ToolClickHandler = new ToolClickEventHandler(RenderHeat);
-				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, plugInImages, toolRenderHeatflowColorbar);
+				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, m_plugInDetailsCategoryImageList, toolRenderHeatflowColorbar);
 
 				ToolsData toolRenderHorizAverageValue = new ToolsData(new Guid(C3D.CS.CH(4852)));
 				toolRenderHorizAverageValue.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -583,7 +583,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolRenderHorizAverageValue.ToolTipText = toolRenderHorizAverageValue.ToolName;
 				toolRenderHorizAverageValue.ToolImageIndex = imgIndexRenderTool;
 				toolRenderHorizAverageValue.ToolClickHandler = new ToolClickEventHandler(renderHorizAverageValue);
-				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, plugInImages, toolRenderHorizAverageValue);
+				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, m_plugInDetailsCategoryImageList, toolRenderHorizAverageValue);
 
 				ToolsData toolNewRenderValue = new ToolsData(new Guid(C3D.CS.CH(4964)));
 				toolNewRenderValue.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
@@ -591,7 +591,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				toolNewRenderValue.ToolTipText = toolNewRenderValue.ToolName;
 				toolNewRenderValue.ToolImageIndex = imgIndexRenderWordIconTool;
 				toolNewRenderValue.ToolClickHandler = new ToolClickEventHandler(SaveRenderValues);
-				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, plugInImages, toolNewRenderValue);
+				plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString(C3D.CS.CH(4567)), imgIndexProjectionTB, m_plugInDetailsCategoryImageList, toolNewRenderValue);
 
 				// Same edition rule as the colour bar: 0, 4 and 5 are exempt. This switch covers
 				// only the modification toolbar instances.
@@ -898,8 +898,8 @@ namespace Brivelin.PlugIns.PsiTherm
 
 				// The table is read from XML at start-up. If that throws, the general handler only
 				// logs it.
-				bi = new Boundary4108Table();
-				bi.LoadFromXML();
+				m_U4108Table = new Boundary4108Table();
+				m_U4108Table.LoadFromXML();
 			}
 			catch (LicenseExpiredException)
 			{

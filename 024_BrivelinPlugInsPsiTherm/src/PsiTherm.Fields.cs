@@ -29,13 +29,22 @@ namespace Brivelin.PlugIns.PsiTherm
         private string n { get { return version; } }
         private string u { get { return date; } }
         internal static Guid VIEMAN_PSIDETAIL_GUID { get { return ELDERO_PSIDETAIL_GUID; } }
+        private static PsiTherm m_plugInInstance { get { return psiTherm; } set { psiTherm = value; } }
+        private static string m_strProfessionalization { get { return ai; } set { ai = value; } }
+        private static ulong m_nMaxElementsInModel { get { return maxCount; } set { maxCount = value; } }
+        private static Boundary4108Table m_U4108Table { get { return boundary4108Table; } set { boundary4108Table = value; } }
+        private static System.Windows.Forms.ImageList m_plugInDetailsCategoryImageList { get { return plugInImages; } }
+        /// <summary>The legend tools (colour bar, material, boundary).</summary>
+        private static ToolsData m_toolDrawColorbar { get { return firstToolsData; } set { firstToolsData = value; } }
+        private static ToolsData m_toolMaterialLegend { get { return secondToolsData; } set { secondToolsData = value; } }
+        private static ToolsData m_toolBoundaryLegend { get { return thirdToolsData; } set { thirdToolsData = value; } }
 
         /// <summary>The edition and the module level as Initialize reads and sets them (ag, ah).</summary>
         private long m_nProfessionalization { get { return ag; } set { ag = (int)value; } }
         private long m_nProfessionalizationLevel { get { return ah; } set { ah = (int)value; } }
 
         /// <summary>Trial days given to the licence check (the licence stand-ins refuse).</summary>
-        private const int MB = 0;
+        private const int MB = 0, m_PW = MB;
 
         /// <summary>The host's plug-in data string.</summary>
         internal static string ai;
