@@ -9,7 +9,6 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
     using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
     using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
     using Brivelin.PlugIns.PsiTherm.Views.Drawing.Legend;
-    using A;
     using ResourceHelper = Brivelin.PlugIns.PsiTherm.ResourceHelper;
     using Brivelin.PrilaZo;
     using Infragistics.Win.Misc;
@@ -47,11 +46,11 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
         protected override void InitLayout()
         {
             this.paddingList.Clear();
-            this.infoTextEditor.Text = ResourceHelper.GetString(TF.L(20628));
-            this.infoTextEditor.Text = this.infoTextEditor.Text + TF.L(33175);
-            this.infoTextEditor.Text = this.infoTextEditor.Text + ResourceHelper.GetString(TF.L(20681));
-            this.infoTextEditor.Text = this.infoTextEditor.Text + TF.L(33175);
-            this.infoTextEditor.Text = this.infoTextEditor.Text + ResourceHelper.GetString(TF.L(20734));
+            this.infoTextEditor.Text = ResourceHelper.GetString(EncodedStrings.Get(20628));
+            this.infoTextEditor.Text = this.infoTextEditor.Text + EncodedStrings.Get(33175);
+            this.infoTextEditor.Text = this.infoTextEditor.Text + ResourceHelper.GetString(EncodedStrings.Get(20681));
+            this.infoTextEditor.Text = this.infoTextEditor.Text + EncodedStrings.Get(33175);
+            this.infoTextEditor.Text = this.infoTextEditor.Text + ResourceHelper.GetString(EncodedStrings.Get(20734));
             base.InitLayout();
             PsiDetailView currentAECData = PsiDetailView.FromControl(this);
             if (currentAECData != null)
@@ -109,7 +108,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                     int num = PaddingData2.RoomIdx;
                     column2.HeaderText = num.ToString();
                     DataGridViewCheckBoxColumn column3 = column;
-                    string str = TF.L(33759);
+                    string str = EncodedStrings.Get(33759);
                     num = PaddingData2.RoomIdx;
                     column3.Name = str + num.ToString();
                     column.Width = 25;
@@ -131,7 +130,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                         {
                             DataGridViewTextBoxCell cell2 = new DataGridViewTextBoxCell
                             {
-                                Value = TF.L(12672)
+                                Value = EncodedStrings.Get(12672)
                             };
                             SetCell(row, 1 + j, cell2);
                             row.Cells[1 + j].ReadOnly = true;
@@ -160,7 +159,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
                         {
                             DataGridViewTextBoxCell cell3 = new DataGridViewTextBoxCell
                             {
-                                Value = TF.L(12672)
+                                Value = EncodedStrings.Get(12672)
                             };
                             SetCell(row2, k, cell3);
                             row2.Cells[k].ReadOnly = true;
@@ -662,7 +661,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             this.splitContainer.Dock = DockStyle.Fill;
             this.splitContainer.FixedPanel = FixedPanel.Panel1;
             this.splitContainer.Location = new Point(0, 0);
-            this.splitContainer.Name = TF.L(33650);
+            this.splitContainer.Name = EncodedStrings.Get(33650);
             this.splitContainer.Panel1.Controls.Add(this.infoGroupBox);
             this.splitContainer.Panel1.Controls.Add(this.roomPairGroupBox);
             this.splitContainer.Panel2.Controls.Add(this.visuGroupBox);
@@ -673,14 +672,14 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             this.infoGroupBox.Anchor = AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Right;
             this.infoGroupBox.Controls.Add(this.infoTextEditor);
             this.infoGroupBox.Location = new Point(3, 3);
-            this.infoGroupBox.Name = TF.L(33681);
+            this.infoGroupBox.Name = EncodedStrings.Get(33681);
             this.infoGroupBox.Size = new Size(0x15c, 0x9d);
             this.infoGroupBox.TabIndex = 3;
-            this.infoGroupBox.Text = TF.L(33696);
+            this.infoGroupBox.Text = EncodedStrings.Get(33696);
             this.infoTextEditor.Dock = DockStyle.Fill;
             this.infoTextEditor.Location = new Point(3, 0x10);
             this.infoTextEditor.Multiline = true;
-            this.infoTextEditor.Name = TF.L(33711);
+            this.infoTextEditor.Name = EncodedStrings.Get(33711);
             this.infoTextEditor.ReadOnly = true;
             this.infoTextEditor.Size = new Size(0x156, 0x8a);
             this.infoTextEditor.TabIndex = 0;
@@ -689,22 +688,22 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             this.roomPairGroupBox.Controls.Add(this.clearButton);
             this.roomPairGroupBox.Controls.Add(this.roomPairGrid);
             this.roomPairGroupBox.Location = new Point(0, 0xa6);
-            this.roomPairGroupBox.Name = TF.L(33413);
+            this.roomPairGroupBox.Name = EncodedStrings.Get(33413);
             this.roomPairGroupBox.Size = new Size(350, 310);
             this.roomPairGroupBox.TabIndex = 2;
-            this.roomPairGroupBox.Text = TF.L(36828);
+            this.roomPairGroupBox.Text = EncodedStrings.Get(36828);
             this.clearButton.Anchor = AnchorStyles.Bottom | AnchorStyles.Left;
             this.clearButton.Location = new Point(3, 0x116);
-            this.clearButton.Name = TF.L(33473);
+            this.clearButton.Name = EncodedStrings.Get(33473);
             this.clearButton.Size = new Size(0x87, 0x19);
             this.clearButton.TabIndex = 6;
-            this.clearButton.Text = TF.L(33498);
+            this.clearButton.Text = EncodedStrings.Get(33498);
             this.clearButton.Click += new EventHandler(this.ClearButton_Click);
             this.roomPairGrid.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
             this.roomPairGrid.ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.AutoSize;
             this.roomPairGrid.Columns.AddRange(new DataGridViewColumn[] { this.roomColumn, this.roomPairColumn });
             this.roomPairGrid.Location = new Point(3, 0x10);
-            this.roomPairGrid.Name = TF.L(33513);
+            this.roomPairGrid.Name = EncodedStrings.Get(33513);
             this.roomPairGrid.RowHeadersBorderStyle = DataGridViewHeaderBorderStyle.None;
             this.roomPairGrid.RowHeadersVisible = false;
             this.roomPairGrid.Size = new Size(0x158, 0x100);
@@ -715,38 +714,38 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
             this.roomPairGrid.CellEnter += new DataGridViewCellEventHandler(this.RoomPairGrid_CellEnter);
             this.roomPairGrid.CellContentClick += new DataGridViewCellEventHandler(this.RoomPairGrid_CellContentClick);
             this.roomColumn.FillWeight = 50f;
-            this.roomColumn.HeaderText = TF.L(33626);
-            this.roomColumn.Name = TF.L(33567);
+            this.roomColumn.HeaderText = EncodedStrings.Get(33626);
+            this.roomColumn.Name = EncodedStrings.Get(33567);
             this.roomColumn.ReadOnly = true;
             this.roomColumn.Width = 50;
             this.roomPairColumn.FillWeight = 25f;
-            this.roomPairColumn.HeaderText = TF.L(33976);
-            this.roomPairColumn.Name = TF.L(33979);
+            this.roomPairColumn.HeaderText = EncodedStrings.Get(33976);
+            this.roomPairColumn.Name = EncodedStrings.Get(33979);
             this.roomPairColumn.Width = 0x19;
             this.visuGroupBox.Controls.Add(this.visuControl);
             this.visuGroupBox.Dock = DockStyle.Fill;
             this.visuGroupBox.Location = new Point(0, 0);
-            this.visuGroupBox.Name = TF.L(33338);
+            this.visuGroupBox.Name = EncodedStrings.Get(33338);
             this.visuGroupBox.Size = new Size(0x18a, 0x1dc);
             this.visuGroupBox.TabIndex = 1;
-            this.visuGroupBox.Text = TF.L(33359);
+            this.visuGroupBox.Text = EncodedStrings.Get(33359);
             this.visuControl.BackColor = Color.White;
             this.visuControl.Dock = DockStyle.Fill;
             this.visuControl.Location = new Point(3, 0x10);
-            this.visuControl.Name = TF.L(33376);
+            this.visuControl.Name = EncodedStrings.Get(33376);
             this.visuControl.Size = new Size(0x184, 0x1c9);
             this.visuControl.TabIndex = 0;
             this.setAllPairsButton.Anchor = AnchorStyles.Bottom | AnchorStyles.Right;
             this.setAllPairsButton.Location = new Point(0xd3, 0x116);
-            this.setAllPairsButton.Name = TF.L(36863);
+            this.setAllPairsButton.Name = EncodedStrings.Get(36863);
             this.setAllPairsButton.Size = new Size(0x88, 0x19);
             this.setAllPairsButton.TabIndex = 6;
-            this.setAllPairsButton.Text = TF.L(36888);
+            this.setAllPairsButton.Text = EncodedStrings.Get(36888);
             this.setAllPairsButton.Click += new EventHandler(this.SetAllPairsButton_Click);
             base.AutoScaleDimensions = new SizeF(6f, 13f);
             base.AutoScaleMode = AutoScaleMode.Font;
             base.Controls.Add(this.splitContainer);
-            base.Name = TF.L(36911);
+            base.Name = EncodedStrings.Get(36911);
             base.Size = new Size(0x2ec, 0x1dc);
             base.Load += new EventHandler(this.RoomPairCrtl_Load);
             base.Layout += new LayoutEventHandler(this.RoomPairCrtl_Layout);

@@ -17,7 +17,6 @@ using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyAEC.Materials;
 using Brivelin.PrilaZo;
-using A;
 
 namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 	public class WallSolePage1Crtl : UserControl {
@@ -379,7 +378,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			this.splitContainer1.Dock = DockStyle.Fill;
 			this.splitContainer1.FixedPanel = FixedPanel.Panel1;
 			this.splitContainer1.Location = new Point(0, 0);
-			this.splitContainer1.Name = TF.L(33650);
+			this.splitContainer1.Name = StringTable.Get(33650);
 			this.splitContainer1.Panel1.Controls.Add(this.ultraGroupBoxInfo);
 			this.splitContainer1.Panel1.Controls.Add(this.ultraGroupBoxMaterials);
 			this.splitContainer1.Panel2.Controls.Add(this.ultraGroupBoxSchematic);
@@ -393,17 +392,17 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			this.ultraGroupBoxInfo.Anchor = AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Right;
 			this.ultraGroupBoxInfo.Controls.Add(this.ultraTextEditor1);
 			this.ultraGroupBoxInfo.Location = new Point(6, 3);
-			this.ultraGroupBoxInfo.Name = TF.L(33681);
+			this.ultraGroupBoxInfo.Name = StringTable.Get(33681);
 			this.ultraGroupBoxInfo.Size = new Size(324, 114);
 			this.ultraGroupBoxInfo.TabIndex = 4;
-			this.ultraGroupBoxInfo.Text = TF.L(33696);
+			this.ultraGroupBoxInfo.Text = StringTable.Get(33696);
 			// 
 			// ultraTextEditor1
 			// 
 			this.ultraTextEditor1.Dock = DockStyle.Fill;
 			this.ultraTextEditor1.Location = new Point(3, 16);
 			this.ultraTextEditor1.Multiline = true;
-			this.ultraTextEditor1.Name = TF.L(33711);
+			this.ultraTextEditor1.Name = StringTable.Get(33711);
 			this.ultraTextEditor1.ReadOnly = true;
 			this.ultraTextEditor1.Size = new Size(318, 95);
 			this.ultraTextEditor1.TabIndex = 0;
@@ -413,10 +412,10 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			this.ultraGroupBoxMaterials.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
 			this.ultraGroupBoxMaterials.Controls.Add(this.dataGrid1);
 			this.ultraGroupBoxMaterials.Location = new Point(6, 123);
-			this.ultraGroupBoxMaterials.Name = TF.L(33932);
+			this.ultraGroupBoxMaterials.Name = StringTable.Get(33932);
 			this.ultraGroupBoxMaterials.Size = new Size(327, 347);
 			this.ultraGroupBoxMaterials.TabIndex = 1;
-			this.ultraGroupBoxMaterials.Text = TF.L(36936);
+			this.ultraGroupBoxMaterials.Text = StringTable.Get(36936);
 			// 
 			// dataGrid1
 			// 
@@ -428,7 +427,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 				this.colMaterial});
 			this.dataGrid1.Dock = DockStyle.Fill;
 			this.dataGrid1.Location = new Point(3, 16);
-			this.dataGrid1.Name = TF.L(33513);
+			this.dataGrid1.Name = StringTable.Get(33513);
 			this.dataGrid1.RowHeadersBorderStyle = DataGridViewHeaderBorderStyle.None;
 			this.dataGrid1.RowHeadersVisible = false;
 			this.dataGrid1.Size = new Size(321, 328);
@@ -442,16 +441,16 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			this.ultraGroupBoxSchematic.Controls.Add(this.cv1);
 			this.ultraGroupBoxSchematic.Dock = DockStyle.Fill;
 			this.ultraGroupBoxSchematic.Location = new Point(0, 0);
-			this.ultraGroupBoxSchematic.Name = TF.L(33338);
+			this.ultraGroupBoxSchematic.Name = StringTable.Get(33338);
 			this.ultraGroupBoxSchematic.Size = new Size(408, 476);
 			this.ultraGroupBoxSchematic.TabIndex = 2;
-			this.ultraGroupBoxSchematic.Text = TF.L(33359);
+			this.ultraGroupBoxSchematic.Text = StringTable.Get(33359);
 			// 
 			// colOnEarth
 			// 
 			this.colOnEarth.FillWeight = 50F;
-			this.colOnEarth.HeaderText = TF.L(36977);
-			this.colOnEarth.Name = TF.L(36994);
+			this.colOnEarth.HeaderText = StringTable.Get(36977);
+			this.colOnEarth.Name = StringTable.Get(36994);
 			this.colOnEarth.Resizable = DataGridViewTriState.True;
 			this.colOnEarth.SortMode = DataGridViewColumnSortMode.Automatic;
 			this.colOnEarth.Width = 61;
@@ -459,23 +458,23 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			// colWidth
 			// 
 			this.colWidth.FillWeight = 50F;
-			this.colWidth.HeaderText = TF.L(37007);
-			this.colWidth.Name = TF.L(37020);
+			this.colWidth.HeaderText = StringTable.Get(37007);
+			this.colWidth.Name = StringTable.Get(37020);
 			this.colWidth.Width = 50;
 			// 
 			// colHeight
 			// 
 			this.colHeight.FillWeight = 50F;
-			this.colHeight.HeaderText = TF.L(37037);
-			this.colHeight.Name = TF.L(37046);
+			this.colHeight.HeaderText = StringTable.Get(37037);
+			this.colHeight.Name = StringTable.Get(37046);
 			this.colHeight.Width = 50;
 			// 
 			// colMaterial
 			// 
 			this.colMaterial.AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells;
 			this.colMaterial.FillWeight = 250F;
-			this.colMaterial.HeaderText = TF.L(26760);
-			this.colMaterial.Name = TF.L(37065);
+			this.colMaterial.HeaderText = StringTable.Get(26760);
+			this.colMaterial.Name = StringTable.Get(37065);
 			this.colMaterial.Resizable = DataGridViewTriState.True;
 			this.colMaterial.SortMode = DataGridViewColumnSortMode.NotSortable;
 			this.colMaterial.Width = 41;
@@ -485,7 +484,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			this.cv1.BackColor = Color.White;
 			this.cv1.Dock = DockStyle.Fill;
 			this.cv1.Location = new Point(3, 16);
-			this.cv1.Name = TF.L(33376);
+			this.cv1.Name = StringTable.Get(33376);
 			this.cv1.Size = new Size(402, 457);
 			this.cv1.TabIndex = 0;
 			// 
@@ -494,7 +493,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 			this.AutoScaleDimensions = new SizeF(6F, 13F);
 			this.AutoScaleMode = AutoScaleMode.Font;
 			this.Controls.Add(this.splitContainer1);
-			this.Name = TF.L(37080);
+			this.Name = StringTable.Get(37080);
 			this.Size = new Size(748, 476);
 			this.Layout += new LayoutEventHandler(this.cv1_1D_Loaded);
 			this.splitContainer1.Panel1.ResumeLayout(false);
