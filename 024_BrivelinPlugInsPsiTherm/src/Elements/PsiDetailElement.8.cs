@@ -189,12 +189,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
         /// <summary>
         /// The unsteady calculation (PsiProps.CalcUnsteady) is of another version: no file holds its
-        /// time loop or its results. The detail is not calculated, and the user is told so.
+        /// time loop or its results, so the detail is not calculated.
         /// </summary>
         private void ExternCalcUnsteady(IView view)
         {
-            System.Windows.Forms.MessageBox.Show(ResourceHelper.GetString("psi_msg_CalcUnsteadyNotAvailable"), ResourceHelper.GetString(A.TF.L(771)),
-                System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information);
         }
 
         /// <summary>
