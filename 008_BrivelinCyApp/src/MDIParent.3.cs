@@ -468,6 +468,24 @@ namespace Brivelin.CyApp
                         }
                     }
                     break;
+                case MenuCategories.Help:
+                    if (this.ay == null)
+                    {
+                        this.ay = new StringObjectDictionary();
+                    }
+                    else if (this.ay.ContainsKey(menuEntry.Key))
+                    {
+                        throw new BaseArgumentOutOfRangeException(MyResources.GetString("MDIParent_KeyOfPlugInMenuItemException"), MyResources.GetString("MDIParentForm_Parameter_Item"));
+                    }
+                    this.ay.Add(menuEntry.Key, menuEntry);
+
+                    PopupMenuTool helpTool = this.bt.Tools[A.MR.L(6296)] as PopupMenuTool;	// the Help menu, keyed as the designer makes it
+                    if (helpTool != null && menuEntry.SubCategory == SubMenuCategories.PlugInHelp)
+                    {
+                        popupTool = helpTool;
+                        popupToolSepQ = this.ay.Count == 1;
+                    }
+                    break;
             } // switch (menuEntry.Category)
 
             if (popupTool != null)
