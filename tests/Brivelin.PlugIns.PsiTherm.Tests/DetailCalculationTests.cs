@@ -1,5 +1,8 @@
 using System;
+using System.Globalization;
+using System.IO;
 using System.Linq;
+using System.Threading;
 using Brivelin.CyAEC.Materials;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Tests;
@@ -7,6 +10,7 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.PrilaZo.IO;
 using Brivelin.PlugIns.PsiTherm.Elements;
+using Brivelin.PlugIns.PsiTherm.Elements.Boundarys;
 using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;
 using Brivelin.PlugIns.PsiTherm.L2DMatrix;
 using Xunit;
@@ -151,6 +155,46 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             Assert.InRange(fRsi, 0.3, 1.0 - 0.25 / 0.89 - 0.01);
             Assert.Equal(0.3, detail.PsiProps.FRsiCalcPosX, 2);
             Assert.Equal(0.3, detail.PsiProps.FRsiCalcPosY, 2);
+        }
+
+        // The DIN 4108 table the plug-in ships, read by its own loader beside the program (here the test host, so the
+        // test puts the shipped file there for the read): each boundary takes its table entry as the boundary page
+        // copies it, so the wall with the heat flow upward inside (Rsi 0.10) and outside air (Rse 0.04) gives
+        // 25 / (0.10 + 0.2 + 2.0 + 0.04) W/m by hand.
+        [Fact]
+        public void BoundaryFromTheDinTableHasItsResistance()
+        {
+            string file = Path.Combine(Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath), "PsiTherm.Boundaries.xml");
+            bool put = !File.Exists(file);
+            if (put)
+                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PsiTherm.Boundaries.xml"), file);
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            Boundary4108Table table = new Boundary4108Table();
+            try
+            {
+                Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");	// the culture whose table lies beside the program
+                table.LoadFromXML();
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+                if (put)
+                    File.Delete(file);
+            }
+            Boundary4108Entry inside = table.list.Single(entry => entry.name == "Innen oben");
+            Boundary4108Entry outside = table.list.Single(entry => entry.name == "Außen");
+
+            IView view;
+            PsiDetailElement detail = Wall(out view);
+            foreach (var boundary in detail.GetBoundaryElements())
+                boundary.BoundProps.Data.CopyValuesFrom(boundary.Polygon.Points[0].x < 0.15 ? inside : outside);
+            detail.PsiProps.CalcType = ePsiThermTypeOfCalculation.psiValue;
+            detail.PsiProps.CalcWithFemCalculation = true;
+            detail.ExternCalc(view, false);
+
+            Assert.Equal(0.10, inside.psiRs, 6);
+            Assert.Equal(0.04, outside.psiRs, 6);
+            Assert.Equal(25.0 / 2.34, detail.FemHeat2D.HeatFlowPerMeter, 3);
         }
 
         // The room matrix of the wall with the inside as room 1 and the outside as room 2: each room at 1 K against
