@@ -5,10 +5,13 @@ using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyCore.Tests;
+using Brivelin.CyCore.Text;
+using Brivelin.CyCore.V2D;
 using Brivelin.PrilaZo.IO;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
+using Brivelin.PlugIns.PsiTherm3D.Elements3D.Text;
 using Brivelin.PlugIns.PsiTherm3D.Forms;
 using Xunit;
 using Application = Brivelin.CyCore.Application;
@@ -167,6 +170,25 @@ namespace Brivelin.PlugIns.PsiTherm3D.Tests
             core.boxClosed = false;
             Assert.False(detail.CalculateHeatFlow(false));
             Assert.False(detail.IsCalculated());
+        }
+
+        // A temperature label placed in a 2D view as the label tool places a view-specific one (in this class for its
+        // started core): its frame lines and text are in the view with the core's Visible bit, which the view draws by.
+        [Fact]
+        public void TemperatureLabelIsDrawnVisible()
+        {
+            Application.DocManager.NewDocument(false, null);
+            Document doc = (Document)Application.DocList[Application.DocList.Count - 1];
+            ViewManGraphics viewMan = new ViewManGraphics(doc, null);
+            IView view = Application.CreateView(doc, viewMan, doc.ActiveFoil, false);
+            TemperatureLabel label = new TemperatureLabel(doc, null, view, true, new TextProperties(typeof(TemperatureLabel), 0),
+                new TemperatureLabelProperties(), new Vector3(0, 0, 0), new Vector3(0, 0, 0));
+            label.Transformation.MoveTo(new Vector3(1, 1, 0));
+            doc.InsertExclusively(label, view.ViewMap, Document.UndoMode.On);
+
+            V2DObjectList pieces = viewMan.ObjectV2DDictionary[label];
+            Assert.NotEmpty(pieces.Cast<V2DObject>());
+            Assert.All(pieces.Cast<V2DObject>(), piece => Assert.True(piece.Visible));
         }
     }
 }

@@ -1208,7 +1208,7 @@ namespace A
                                         // regeneration and subject to visibility control, so it is
                                         // rebuilt together with the view.
                                         viewMan.InsertPoly3Ex(bConstructionalElement, current.Conturs, lineProperties,
-                                                        fillProps, V2DObjectBehaviorFlags.CanBeDeleted |
+                                                        fillProps, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.CanBeDeleted |
                                                                    V2DObjectBehaviorFlags.IsRegenerationCritical |
                                                                    V2DObjectBehaviorFlags.CanBeVisibilityControlled);
                                     }

@@ -174,7 +174,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 					specProps.drawFEMElements = false;
 					specProps.drawFillColor = true;
 					specProps.fillColorTrans = plot.Plot2DProps.DrawFillTransparentFactor;
-					global::Brivelin.PlugIns.PsiTherm3D.V2D.V2DPsiTherm3D T3DobjekTemp = new global::Brivelin.PlugIns.PsiTherm3D.V2D.V2DPsiTherm3D(viewMan, eList, (Brivelin.PlugIns.PsiTherm3D.V2D.V2DPsiTherm3DProperties)specProps, CyCore.V2D.V2DObjectBehaviorFlags.DrawOutline | CyCore.V2D.V2DObjectBehaviorFlags.DrawFillClearOpenings);
+					global::Brivelin.PlugIns.PsiTherm3D.V2D.V2DPsiTherm3D T3DobjekTemp = new global::Brivelin.PlugIns.PsiTherm3D.V2D.V2DPsiTherm3D(viewMan, eList, (Brivelin.PlugIns.PsiTherm3D.V2D.V2DPsiTherm3DProperties)specProps, CyCore.V2D.V2DObjectBehaviorFlags.Visible | CyCore.V2D.V2DObjectBehaviorFlags.DrawOutline | CyCore.V2D.V2DObjectBehaviorFlags.DrawFillClearOpenings);
 					// The temporary 2D object is registered with this element as its owner in the
 					// view.
 					viewMan.InsertV2DObject(this, T3DobjekTemp);

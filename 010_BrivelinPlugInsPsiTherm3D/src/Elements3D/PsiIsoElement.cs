@@ -269,7 +269,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
                     prop.DrawFreeIsoColor = detailElem.DetailProps.DrawFreeIsoColor;
 
                     V2DPsiTherm3D v2dEleme = new V2DPsiTherm3D
-                        (viewMan, plElem, prop, V2DObjectBehaviorFlags.RedrawOnChangingView | V2DObjectBehaviorFlags.RecalcBoundaryOnZoom);
+                        (viewMan, plElem, prop, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.RedrawOnChangingView | V2DObjectBehaviorFlags.RecalcBoundaryOnZoom);
                     viewMan.InsertV2DObject(this, v2dEleme);
 
                     // Labels are inserted as separate text objects, one per polyline in the
@@ -451,7 +451,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
             Vector3 insertPoint = viewMan.ViewManCtoWC(node3d);
 
             viewMan.InsertText(this, insertPoint,
-                textProp, textHeight, cellWidth, V2DObjectBehaviorFlags.RedrawOnChangingView |
+                textProp, textHeight, cellWidth, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.RedrawOnChangingView |
                                              V2DObjectBehaviorFlags.RecalcBoundaryOnZoom);
         }
 

@@ -257,7 +257,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
                     // The object is redrawn on view changes, and its boundary is recalculated on
                     // zoom.
                     V2DPsiTherm3D v2dEleme = new V2DPsiTherm3D
-                        (viewMan, plElem, prop, V2DObjectBehaviorFlags.RedrawOnChangingView | V2DObjectBehaviorFlags.RecalcBoundaryOnZoom);
+                        (viewMan, plElem, prop, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.RedrawOnChangingView | V2DObjectBehaviorFlags.RecalcBoundaryOnZoom);
                     viewMan.InsertV2DObject(this, v2dEleme);
                 }
             }

@@ -625,7 +625,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
                     itemVSLoop.Conturs,
                     lineProps,
                     fillProperties,
-                    V2DObjectBehaviorFlags.LockReset);
+                    V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.LockReset);
                 }
               }
 
@@ -657,7 +657,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
                   pvaData,
                   protoTypeView.ViewMan as ViewManSection,
                   darkerColor,
-                  V2DObjectBehaviorFlags.LockReset);
+                  V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.LockReset);
                 protoTypeView.ViewMan.InsertV2DObject(plot2DElement, faceGroup);
               }
             }
@@ -752,7 +752,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
             tempProperties,
             fineTextSize,
             textSizeBy,
-            V2DObjectBehaviorFlags.LockReset | V2DObjectBehaviorFlags.LockMove);
+            V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.LockReset | V2DObjectBehaviorFlags.LockMove);
 
           #endregion Text
         }

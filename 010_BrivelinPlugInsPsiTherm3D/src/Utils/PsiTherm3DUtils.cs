@@ -91,7 +91,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Utils
       // This moves the caller's position vector into view coordinates in place. The inserted text
       // is an orphan and is not saved with the drawing.
       position.Transform(viewMan.Transform);
-      viewMan.InsertText(baseObject, position, textProperty, textHight, textWidth, V2DObjectBehaviorFlags.OrphanObj | V2DObjectBehaviorFlags.NoSave);
+      viewMan.InsertText(baseObject, position, textProperty, textHight, textWidth, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.OrphanObj | V2DObjectBehaviorFlags.NoSave);
     }
 
     public static TextProperties CreateTextProperty<T>(double textHight, string text, HAlignment horizontalAlignment)

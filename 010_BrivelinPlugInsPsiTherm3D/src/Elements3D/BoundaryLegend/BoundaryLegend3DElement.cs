@@ -423,7 +423,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
                         lineProperties.FillProperties.FillStyle = FillStyle.Solid;
                         // Swatches are gathered into one list and inserted together after the
                         // loop; the text objects go in one by one as each row is drawn.
-                        V2DPolygon v2Dpolygon = new V2DPolygon(poly, lineProperties.FillProperties, lineProperties, V2DObjectBehaviorFlags.CanBeHighlighted | V2DObjectBehaviorFlags.CanBeSelected);
+                        V2DPolygon v2Dpolygon = new V2DPolygon(poly, lineProperties.FillProperties, lineProperties, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.CanBeHighlighted | V2DObjectBehaviorFlags.CanBeSelected);
                         int num4 = polygons.Add((V2DObject)v2Dpolygon);
                         TextProperties textProp1 = PsiTherm3DUtils.CreateTextProperty<BoundaryLegend3DElement>(legendProps.TextSize, string.Format(A.CLL.L(51607), boundary3Ditem.Number), HAlignment.Left);
                         PsiTherm3DUtils.InsertTextObj(this, viewMan, textProp1, new Vector3(xCoordinates[0], num3, 0.0), legendProps.TextSize, legendProps.NumberWidth);

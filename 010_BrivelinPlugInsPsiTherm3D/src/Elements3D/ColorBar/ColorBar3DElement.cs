@@ -243,7 +243,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
                 lineProp.FillProperties.FillStyle = FillStyle.Solid;
 
                 V2DPolygon boxPolyV2D = new V2DPolygon(boxPoly, lineProp.FillProperties, lineProp,
-                    V2DObjectBehaviorFlags.OtherViewsCannotDelete | V2DObjectBehaviorFlags.OtherViewsCannotSelect);
+                    V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.OtherViewsCannotDelete | V2DObjectBehaviorFlags.OtherViewsCannotSelect);
                 parent.Add(boxPolyV2D);
             }
 
@@ -266,7 +266,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
             boxLP.FillProperties = new FillProperties();
             boxLP.FillProperties.FillStyle = FillStyle.Empty;
             V2DPolygon boxPolyV2D = new V2DPolygon(boxPoly, boxLP.FillProperties, boxLP,
-                V2DObjectBehaviorFlags.OtherViewsCannotDelete | V2DObjectBehaviorFlags.OtherViewsCannotSelect);
+                V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.OtherViewsCannotDelete | V2DObjectBehaviorFlags.OtherViewsCannotSelect);
 
             visu.InsertV2DObject(this, boxPolyV2D);
         }
@@ -357,7 +357,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
                 textPosition.Transform(visu.Transform);
 
                 visu.InsertText(this, textPosition, textProperties, resX, l,
-                    V2DObjectBehaviorFlags.OtherViewsCannotDelete
+                    V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.OtherViewsCannotDelete
                     | V2DObjectBehaviorFlags.OtherViewsCannotSelect);
 
                 H -= T;

@@ -261,7 +261,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
           linePoly.FillProperties.FillColor = colMatPic;
           linePoly.FillProperties.FillStyle = FillStyle.SOLID;
           V2DPolygon polyMatPic = new V2DPolygon(polygonPolyMat, linePoly.FillProperties, linePoly,
-          V2DObjectBehaviorFlags.NONE | V2DObjectBehaviorFlags.USER_SELECTABLE |
+          V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.NONE | V2DObjectBehaviorFlags.USER_SELECTABLE |
           V2DObjectBehaviorFlags.DELETABLE_BY_USER);
           int polyMatPicID = objectList.Add(polyMatPic);
 

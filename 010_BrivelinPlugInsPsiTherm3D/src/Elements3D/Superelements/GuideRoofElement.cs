@@ -241,7 +241,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                         while (ln3Enum.MoveNext())
                         {
                             Line3 ln3 = ln3Enum.Current;
-                            topView.InsertLineSegment(this, ln3.p1, ln3.p2, new LineProperties(), V2DObjectBehaviorFlags.Parent);
+                            topView.InsertLineSegment(this, ln3.p1, ln3.p2, new LineProperties(), V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Parent);
                         }
 
                     return;

@@ -191,9 +191,9 @@ public class TemperatureLabel : BChildText
 			if (width > 1e-05)
 			{   // insert line
 				if (viewManSection != null)
-					viewManSection.InsertLineSegmentNoClip(this, arrowPoint, arrowPoint + tHorzVector * width, labelProps.LineProps, V2DObjectBehaviorFlags.EnableSelection | V2DObjectBehaviorFlags.EnableWorldPostProcessing);
+					viewManSection.InsertLineSegmentNoClip(this, arrowPoint, arrowPoint + tHorzVector * width, labelProps.LineProps, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.EnableSelection | V2DObjectBehaviorFlags.EnableWorldPostProcessing);
 				else
-					viewMan.InsertLineSegment(this, arrowPoint, arrowPoint + tHorzVector * width, labelProps.LineProps, V2DObjectBehaviorFlags.EnableSelection | V2DObjectBehaviorFlags.EnableWorldPostProcessing);
+					viewMan.InsertLineSegment(this, arrowPoint, arrowPoint + tHorzVector * width, labelProps.LineProps, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.EnableSelection | V2DObjectBehaviorFlags.EnableWorldPostProcessing);
 			}
 
 			if (brPoint != null)
@@ -203,16 +203,16 @@ public class TemperatureLabel : BChildText
 				if (!brPoint.NearEqual(attachmentPoints[0]))
 				{
 					if (viewManSection != null)
-						viewManSection.InsertLineSegmentNoClip(this, attachmentPoints[0], brPoint, labelProps.LineProps, V2DObjectBehaviorFlags.EnableSelection | V2DObjectBehaviorFlags.EnableWorldPostProcessing,
+						viewManSection.InsertLineSegmentNoClip(this, attachmentPoints[0], brPoint, labelProps.LineProps, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.EnableSelection | V2DObjectBehaviorFlags.EnableWorldPostProcessing,
 							drawingPriority - 1);
 					else
-						viewMan.InsertLineSegment(this, attachmentPoints[0], brPoint, labelProps.LineProps, V2DObjectBehaviorFlags.EnableSelection | V2DObjectBehaviorFlags.EnableWorldPostProcessing, drawingPriority - 1);
+						viewMan.InsertLineSegment(this, attachmentPoints[0], brPoint, labelProps.LineProps, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.EnableSelection | V2DObjectBehaviorFlags.EnableWorldPostProcessing, drawingPriority - 1);
 				}
 			}
 			// insert text at the label position
 			if (tProp.Text.Length > 0)
 				viewMan.InsertText(this, itemPoint, textProps, rectHeight, rectWidth,
-					V2DObjectBehaviorFlags.EnableSelection | V2DObjectBehaviorFlags.EnableWorldPostProcessing, drawingPriority + 1);
+					V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.EnableSelection | V2DObjectBehaviorFlags.EnableWorldPostProcessing, drawingPriority + 1);
 		}
 		catch (Exception e)
 		{
