@@ -8,7 +8,7 @@ using Brivelin.CyMath;
 namespace Brivelin.PlugIns.Graphics2D
 {
 	/// <summary>
-	/// Line tool: the two points given become a line with the line properties last chosen.
+	/// Line tool (LineConnected): each point after the first ends a line from the point before, with the line properties last chosen.
 	/// </summary>
 	public class LineTool : ToolTwoPoints
 	{
@@ -40,6 +40,11 @@ namespace Brivelin.PlugIns.Graphics2D
 			if (result == Tool.Result.Done)
 			{
 				CreateLineAndInsert();
+				// LineConnected: the next line starts where this one ended (Esc or the menu's cancel releases it,
+				// ToolTwoPoints' count 1 handling); the tool runs until its menu's exit, as 009's other tools do
+				StartPoint = new Vector3(CurrentPoint);
+				Count = 1;
+				result = Tool.Result.GoOn;
 			}
 			return result;
 		}

@@ -90,6 +90,20 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             Assert.Equal(6.0, line.EndPoint.y, 9);
         }
 
+        /// <summary>LineConnected runs on after a line: the next point ends a line from the last one.</summary>
+        [Fact]
+        public void TheLineToolGoesOnFromTheEndOfItsLastLine()
+        {
+            Document doc = NewDocument();
+            LineTool tool = new LineTool(doc, doc.Views[0].ActiveFoil, "Line", null, Tool.ExclusiveMode.Exclusive);
+            Feed(doc, tool, new Vector3(0, 0, 0), new Vector3(4, 0, 0), new Vector3(4, 3, 0));
+
+            Assert.Same(tool, doc.ToolStack.Peek());
+            BaseLine second = ObjectsOf<BaseLine>(doc).Single(l => l.StartPoint.x == 4.0);
+            Assert.Equal(0.0, second.StartPoint.y, 9);
+            Assert.Equal(3.0, second.EndPoint.y, 9);
+        }
+
         [Fact]
         public void TheCircleToolByCentreAndPointPutsACircle()
         {
