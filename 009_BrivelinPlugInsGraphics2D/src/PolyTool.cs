@@ -46,6 +46,17 @@ namespace Brivelin.PlugIns.Graphics2D
 			return base.Finish(aborted);
 		}
 
+		/// <summary>Enter finishes the outline (ToolPolygon's DoneByEnter): the points so far are inserted.</summary>
+		public override Tool.Result OnKeyDown(object sender, System.Windows.Forms.KeyEventArgs e, IViewMapGeo viewMap)
+		{
+			Tool.Result result = base.OnKeyDown(sender, e, viewMap);
+			if (result == Tool.Result.Done)
+			{
+				InsertPoly();
+			}
+			return result;
+		}
+
 		private void InsertPoly()
 		{
 			Poly3 poly = new Poly3(Poly);

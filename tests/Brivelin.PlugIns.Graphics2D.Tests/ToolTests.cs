@@ -166,6 +166,20 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             Assert.Equal(new[] { 0.0, 0.0, 3.0 }, poly.Polygon.Points.Select(p => p.y).ToArray());
         }
 
+        /// <summary>Enter finishes the polyline (DoneByEnter); its points so far are inserted.</summary>
+        [Fact]
+        public void EnterFinishesThePolylineWithItsPoints()
+        {
+            Document doc = NewDocument();
+            Feed(doc, new PolyTool(doc, doc.Views[0].ActiveFoil, "Polyline", ToolPolygon.PolyType.Open),
+                new Vector3(0, 0, 0), new Vector3(4, 0, 0), new Vector3(4, 3, 0));
+            doc.ToolStack.OnKeyDown(null, new System.Windows.Forms.KeyEventArgs(System.Windows.Forms.Keys.Return), null);
+
+            BasePoly poly = Assert.Single(ObjectsOf<BasePoly>(doc));
+            Assert.Equal(3, poly.Polygon.PointCount);
+            Assert.True(doc.ToolStack.IsEmpty);
+        }
+
         [Fact]
         public void ThePolygonToolClosesThePolygonOnItsFirstPoint()
         {
