@@ -535,6 +535,11 @@ namespace Infragistics.Win.UltraWinToolbars
                 drop.Enabled = shared.Enabled; drop.ToolTipText = shared.ToolTipText ?? shared.Caption;
                 drop.DisplayStyle = imageOnly ? ToolStripItemDisplayStyle.Image : ToolStripItemDisplayStyle.ImageAndText;
                 if (drop is ToolStripSplitButton split) split.ButtonClick += (s, e) => manager.OnToolClick(root);
+                // Mono shows an item's tool tip 500 ms after the pointer came onto it, also once its drop-down is open:
+                // the tip then lies on the drop-down's first entry and takes the click meant for it; no tip while open
+                string tip = drop.ToolTipText;
+                drop.DropDownOpening += (s, e) => { drop.AutoToolTip = false; drop.ToolTipText = ""; };
+                drop.DropDownClosed += (s, e) => { drop.AutoToolTip = true; drop.ToolTipText = tip; };
                 AddMenuItems(drop.DropDownItems, popup.Tools);
                 return drop;
             }
