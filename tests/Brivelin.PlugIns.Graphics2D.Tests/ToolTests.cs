@@ -90,6 +90,20 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             Assert.Equal(6.0, line.EndPoint.y, 9);
         }
 
+        /// <summary>LineConnected runs on after a line: the next point ends a line from the last one.</summary>
+        [Fact]
+        public void TheLineToolGoesOnFromTheEndOfItsLastLine()
+        {
+            Document doc = NewDocument();
+            LineTool tool = new LineTool(doc, doc.Views[0].ActiveFoil, "Line", null, Tool.ExclusiveMode.Exclusive);
+            Feed(doc, tool, new Vector3(0, 0, 0), new Vector3(4, 0, 0), new Vector3(4, 3, 0));
+
+            Assert.Same(tool, doc.ToolStack.Peek());
+            BaseLine second = ObjectsOf<BaseLine>(doc).Single(l => l.StartPoint.x == 4.0);
+            Assert.Equal(0.0, second.StartPoint.y, 9);
+            Assert.Equal(3.0, second.EndPoint.y, 9);
+        }
+
         [Fact]
         public void TheCircleToolByCentreAndPointPutsACircle()
         {
@@ -150,6 +164,20 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             Assert.False(poly.Polygon.Closed);
             Assert.Equal(new[] { 0.0, 4.0, 4.0 }, poly.Polygon.Points.Select(p => p.x).ToArray());
             Assert.Equal(new[] { 0.0, 0.0, 3.0 }, poly.Polygon.Points.Select(p => p.y).ToArray());
+        }
+
+        /// <summary>Enter finishes the polyline (DoneByEnter); its points so far are inserted.</summary>
+        [Fact]
+        public void EnterFinishesThePolylineWithItsPoints()
+        {
+            Document doc = NewDocument();
+            Feed(doc, new PolyTool(doc, doc.Views[0].ActiveFoil, "Polyline", ToolPolygon.PolyType.Open),
+                new Vector3(0, 0, 0), new Vector3(4, 0, 0), new Vector3(4, 3, 0));
+            doc.ToolStack.OnKeyDown(null, new System.Windows.Forms.KeyEventArgs(System.Windows.Forms.Keys.Return), null);
+
+            BasePoly poly = Assert.Single(ObjectsOf<BasePoly>(doc));
+            Assert.Equal(3, poly.Polygon.PointCount);
+            Assert.True(doc.ToolStack.IsEmpty);
         }
 
         [Fact]
