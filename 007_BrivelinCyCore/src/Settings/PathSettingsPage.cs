@@ -83,6 +83,7 @@ namespace Brivelin.CyCore.Settings
             this.Controls.Add(this.m_objectGroupBox);
             this.Controls.Add(this.m_materialGroupBox);
             this.Name = "PathSettingsPage";
+            resources.ApplyResources(this, "$this");
             ((System.ComponentModel.ISupportInitialize)(this.m_materialGroupBox)).EndInit();
             this.m_materialGroupBox.ResumeLayout(false);
             ((System.ComponentModel.ISupportInitialize)(this.m_objectGroupBox)).EndInit();

@@ -72,6 +72,15 @@ namespace Brivelin.CyCore.Settings
 
 		#endregion
 
+		/// <summary>
+		/// Builds the controls of a pre-initialized page when it is first shown.
+		/// </summary>
+		public override void PostInitialize()
+		{
+			base.PostInitialize();
+			InitializeComponent();
+		}
+
 		#region Dispose
 		/// <summary>
 		/// Clean up any resources being used.

@@ -85,6 +85,15 @@ namespace Brivelin.CyCore.Settings
 
         #region Base class overrides
         /// <summary>
+        /// Builds the controls of a pre-initialized page when it is first shown.
+        /// </summary>
+        public override void PostInitialize()
+        {
+            base.PostInitialize();
+            InitializeComponent();
+        }
+
+        /// <summary>
         /// Initializes the dialog page.
         /// </summary>
         /// <param name="sender">Sender object</param>

@@ -16,6 +16,14 @@ namespace Brivelin.CyCore.Settings
     {
         #region Methods
         /// <summary>
+        /// Initializes a new instance of the UnitSettingsPage class.
+        /// </summary>
+        public UnitSettingsPage()
+        {
+            InitializeComponent();
+        }
+
+        /// <summary>
         /// Overridden 
         /// </summary>
         protected override void Dispose(bool disposing)
