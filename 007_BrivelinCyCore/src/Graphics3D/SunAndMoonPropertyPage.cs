@@ -293,6 +293,11 @@ namespace Brivelin.CyCore.Graphics3D
             sec = Math.Floor(((((rad - deg) * 60.0) - min) * 60.0));
         }
 
+        public SunAndMoonPropertyPage()
+        {
+            InitializeComponent();
+        }
+
         /// <summary>
         /// The components container is disposed only on an explicit dispose, not during
         /// finalization.

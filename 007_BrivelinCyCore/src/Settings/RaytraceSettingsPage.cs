@@ -18,6 +18,11 @@ namespace Brivelin.CyCore.Settings
 	/// </summary>
 	public class RaytraceSettingsPage : CyUserDialogPage
 	{
+		public RaytraceSettingsPage()
+		{
+			InitializeComponent();
+		}
+
 		protected override void Dispose(bool disposing)
 		{
 			if (disposing)

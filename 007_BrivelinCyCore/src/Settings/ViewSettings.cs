@@ -487,6 +487,11 @@ public class ViewSettingsPage : CyUserDialogPage
 
 	private System.ComponentModel.IContainer components;
 
+	public ViewSettingsPage()
+	{
+		InitializeComponent();
+	}
+
 	protected override void Dispose(bool disposing)
 	{
 		if (disposing && components != null)

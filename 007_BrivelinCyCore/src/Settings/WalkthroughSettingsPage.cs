@@ -47,6 +47,11 @@ namespace Brivelin.CyCore.Settings
         /// </summary>
         private System.ComponentModel.IContainer components = null;
 
+        public WalkthroughSettingsPage()
+        {
+            InitializeComponent();
+        }
+
         /// <summary>
         /// cleaning up current resources.
         /// </summary>
