@@ -23,6 +23,11 @@ namespace Brivelin.CyCore
       private TextBox      tbName;
       #endregion
 
+      public DocumentDataPage()
+      {
+         InitializeComponent();
+      }
+
       protected override void Dispose(bool disposing)
       {
 

@@ -27,6 +27,11 @@ namespace Brivelin.CyCore
 
 		private Infragistics.Win.UltraWinEditors.UltraTextEditor nameEditor;
 
+		public FoilPropertiesPage()
+		{
+			InitializeComponent();
+		}
+
 		protected override void Dispose(bool disposing)
 		{
 			if (disposing)

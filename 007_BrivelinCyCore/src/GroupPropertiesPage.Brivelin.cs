@@ -33,6 +33,11 @@ namespace Brivelin.CyCore
 
         // Protected Methods (2) 
 
+		public GroupPropertiesPage()
+		{
+			InitializeComponent();
+		}
+
 		/// <summary>
 		/// Clean up any resources being used.
 		/// </summary>

@@ -36,6 +36,11 @@ namespace Brivelin.CyCore
 
         // Protected Methods (2) 
 
+		public NorthArrowPropertiesPage()
+		{
+			InitializeComponent();
+		}
+
 		/// <summary>
 		/// Clean up any resources being used.
 		/// </summary>

@@ -30,6 +30,11 @@ namespace Brivelin.CyCore.Measurement
         private System.Windows.Forms.CheckBox useGlobalUnitCheckBox;
         private System.ComponentModel.IContainer components;
 
+        public MeasurePropertyPage()
+        {
+            InitializeComponent();
+        }
+
         protected override void Dispose( bool disposing )
         {
             if( disposing )

@@ -126,6 +126,11 @@ namespace Brivelin.CyCore.Tools
         #endregion
 
         #region Dispose
+        public ToolPOVDataPage()
+        {
+            InitializeComponent();
+        }
+
         /// <summary>
         /// Clean up any resources being used.
         /// </summary>

@@ -54,6 +54,11 @@ public class View2DPropertiesPage :
   /// Clean up any resources being used.
   /// </summary>
 
+  public View2DPropertiesPage()
+  {
+    InitializeComponent();
+  }
+
   protected override void Dispose(bool disposing)
   {
     if (disposing)
