@@ -275,6 +275,25 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             }
         }
 
+        // The boundary legend tool (a one-point tool, as the colour bar's and the material legend's) places its legend
+        // at the point it takes, on the detail (it waited for a result the one-point tool never gives: no legend came).
+        [Fact]
+        public void BoundaryLegendToolPlacesItsLegend()
+        {
+            IView view;
+            PsiDetailElement detail = Wall(out view);
+            Brivelin.CyCore.Tools.Tool tool = new Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend.ToolBoundaryLegend(detail, detail.Document,
+                view.ActiveFoil, "legend", Brivelin.CyCore.Tools.Tool.ExclusiveMode.singleActive);
+            detail.Document.ToolStack.Push(tool, true);
+            tool.CurrentTransferPoint = new Vector3(0.5, 0.5, 0);
+            tool.TransferPoint();
+
+            var legend = Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend.BoundaryLegendElement.Find(view.ViewMap.ViewFoil);
+            Assert.NotNull(legend);
+            Assert.Same(detail, legend.ParentObj);
+            Assert.Equal(0.5, legend.Transformation.ExtractTranslate().x, 6);
+        }
+
         // The XML report written when saving (WriteXmlOutput over the document's details): the calculated wall with
         // its results and the pictures file beside it (a result element named with '%' once failed every detail).
         [Fact]

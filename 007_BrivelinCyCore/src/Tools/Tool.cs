@@ -113,7 +113,7 @@ namespace Brivelin.CyCore.Tools
          Ok = Done,
          finished = Done,
          FiredAction = Done,
-         CancelTool = Abort,
+         CancelTool = Done,	// the point a one-point tool takes (ToolBoundaryLegend places its legend on it)
          Cancelled = Abort,
          Error = Abort,
          CleanedUp = Exit,
