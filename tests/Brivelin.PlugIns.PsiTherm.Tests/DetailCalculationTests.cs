@@ -294,6 +294,35 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             Assert.Equal(0.5, legend.Transformation.ExtractTranslate().x, 6);
         }
 
+        static AECMaterial Material(string name, double lambda, double density, double mu)
+        {
+            AECMaterialData data = new AECMaterialData(name);
+            data.ThermalConductivity = lambda;
+            data.RawDensity = density;
+            data.DiffusionResistanceMin = data.DiffusionResistanceMax = mu;
+            return new AECMaterial(data);
+        }
+
+        // The U-value section page hands the section's layers and its Rsi/Rse to its Glaser diagram under the page's
+        // DIN 4108-3 climate: 10 cm insulation inside 2 cm of a tight board condenses 8.34 kg/m² (by hand, as in
+        // GlaserDiagramTests). The page could not be built: its layout resources were in no file.
+        [Fact]
+        public void UValueSectionPageShowsTheSectionsGlaserDiagram()
+        {
+            UValueSectionProperties section = new UValueSectionProperties(typeof(UValueSectionElement), 0) { Rsi = 0.25, Rse = 0.04 };
+            section.LayerList.Add(new UValueSectionLayer(Material("Insulation", 0.04, 30, 1), 0.10));
+            section.LayerList.Add(new UValueSectionLayer(Material("Board", 0.2, 600, 100), 0.02));
+            using (var page = new Brivelin.PlugIns.PsiTherm.Elements.Pages.UValueSectionPage())
+            using (var form = new System.Windows.Forms.Form())
+            {
+                page.SetDataReference(section);
+                form.Controls.Add(page);
+                form.Show();
+                page.PerformLayout();
+                Assert.Equal(8.344, Find<Brivelin.Glaserdiagramm.GlaserControl>(page).Tauwasser, 2);
+            }
+        }
+
         // The XML report written when saving (WriteXmlOutput over the document's details): the calculated wall with
         // its results and the pictures file beside it (a result element named with '%' once failed every detail).
         [Fact]
