@@ -323,6 +323,28 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             }
         }
 
+        class LegendPage : Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend.MaterialLegendPage
+        {
+            public void Transfer(bool toData) { UpdateDialogData(toData); }
+        }
+
+        // The material legend page shows the legend's sizes and writes them back (its controls were never built, as
+        // the colour bar's, boundary legend's and temperature label's pages: no constructor called InitializeComponent).
+        [Fact]
+        public void MaterialLegendPageTakesTheLegendsSizesBack()
+        {
+            var legend = new Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend.MaterialLegendProperties(typeof(Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend.MaterialLegendElement), 0);
+            legend.TextSize = 0.7;
+            using (LegendPage page = new LegendPage())
+            {
+                page.SetDataReference(legend);
+                page.Transfer(false);
+                legend.TextSize = 5;
+                page.Transfer(true);
+            }
+            Assert.Equal(0.7, legend.TextSize, 6);
+        }
+
         // The XML report written when saving (WriteXmlOutput over the document's details): the calculated wall with
         // its results and the pictures file beside it (a result element named with '%' once failed every detail).
         [Fact]

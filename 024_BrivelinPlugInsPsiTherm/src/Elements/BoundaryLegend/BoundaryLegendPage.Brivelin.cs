@@ -6,6 +6,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
     {
         private System.ComponentModel.IContainer components = null;
 
+        public BoundaryLegendPage()
+        {
+            InitializeComponent();
+        }
+
         protected override Brivelin.CyGUI.Base.UpdateDialogDataResult UpdateDialogData(bool updateDialogData)
         {
             try

@@ -27,6 +27,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
 	/// </summary>
 	public class ColorBarPage : CyUserDialogPage
 	{
+		public ColorBarPage()
+		{
+			InitializeComponent();
+		}
+
 		private System.ComponentModel.IContainer  components;
 
 		private NumericEditor	numWidth;

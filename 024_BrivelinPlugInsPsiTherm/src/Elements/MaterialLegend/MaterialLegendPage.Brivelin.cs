@@ -8,6 +8,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
 {
     public class MaterialLegendPage : CyUserDialogPage
     {
+        public MaterialLegendPage()
+        {
+            InitializeComponent();
+        }
+
         /// <summary>
         /// Required designer variable.
         /// </summary>

@@ -17,6 +17,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
 	/// </summary>
 	public class TemperatureLabelPage : CyUserDialogPage
 	{
+		public TemperatureLabelPage()
+		{
+			InitializeComponent();
+		}
+
 		#region Designer generated code
 		/// <summary>
 		/// Required method for Designer support - do not modify
