@@ -345,6 +345,26 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             Assert.Equal(0.7, legend.TextSize, 6);
         }
 
+        class DetailPage : Brivelin.PlugIns.PsiTherm.Elements.Pages.PsiDetailPage
+        {
+            public void Transfer(bool toData) { UpdateDialogData(toData); }
+        }
+
+        // The detail's property page hands the detail's settings to its main control (the page could not be built: its
+        // layout resources were in no file).
+        [Fact]
+        public void DetailPageShowsTheDetailsSettingsInItsMainControl()
+        {
+            PsiDetailProperties props = new PsiDetailProperties(typeof(PsiDetailElement), 0);
+            props.RemarkText1 = "eaves";
+            using (DetailPage page = new DetailPage())
+            {
+                page.SetDataReference(props);
+                page.Transfer(false);
+                Assert.Equal("eaves", page.Controls.Find("mTextRemark1", true)[0].Text);
+            }
+        }
+
         // The XML report written when saving (WriteXmlOutput over the document's details): the calculated wall with
         // its results and the pictures file beside it (a result element named with '%' once failed every detail).
         [Fact]
