@@ -275,6 +275,26 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             }
         }
 
+        // After the calculation each boundary line keeps its heat flow and its number, which the boundary legend and
+        // the boundary's lettering show: 25 / 2.37 W/m into the wall inside, out of it outside (the lines handed to the
+        // mesh lay 0.5 mm off the boundaries, so no line was found again: the legend showed no flows).
+        [Fact]
+        public void BoundariesKeepTheirHeatFlowForTheLegend()
+        {
+            IView view;
+            PsiDetailElement detail = Wall(out view);
+            detail.PsiProps.CalcType = ePsiThermTypeOfCalculation.psiValue;
+            detail.PsiProps.CalcWithFemCalculation = true;
+            detail.ExternCalc(view, false);
+
+            foreach (BoundaryElement boundary in detail.GetBoundaryElements())
+            {
+                double sign = boundary.Polygon.Points[0].x < 0.15 ? 1.0 : -1.0;	// inside at x = 0
+                Assert.Equal(sign * 25.0 / 2.37, boundary.GetHeatFlows()[0], 3);
+                Assert.NotEqual("", boundary.GetLetterings()[0]);
+            }
+        }
+
         // The boundary legend tool (a one-point tool, as the colour bar's and the material legend's) places its legend
         // at the point it takes, on the detail (it waited for a result the one-point tool never gives: no legend came).
         [Fact]

@@ -45,9 +45,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         }
 
         /// <summary>
-        /// Moves a boundary point by distance off the material, into the cells around the detail:
-        /// along the mean of the eight compass directions that lead outside the outer contour.
-        /// Null when every direction stays inside (or there is no contour).
+        /// Snaps a boundary point onto the detail's contour: the nearest contour point when it lies
+        /// within distance (two ends that snap together make the caller drop the line). Null when
+        /// no contour lies that near (or there is no contour), so the point stays as drawn.
         /// </summary>
         private Vector2 CalculateShiftedPoint(Vector2 point, double distance)
         {
@@ -55,40 +55,28 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             {
                 return null;
             }
-            Vector2 sum = new Vector2(0.0, 0.0);
-            for (int i = 0; i < 8; i++)
-            {
-                Vector2 dir = new Vector2(Math.Cos(i * Math.PI / 4), Math.Sin(i * Math.PI / 4));
-                if (!this.IsInsideBoundContur(new Vector2(point.x + dir.x * distance, point.y + dir.y * distance)))
-                {
-                    sum = sum + dir;
-                }
-            }
-            if (sum.Length < 1e-09)
-            {
-                return null;
-            }
-            return new Vector2(point.x + sum.x / sum.Length * distance, point.y + sum.y / sum.Length * distance);
-        }
-
-        private bool IsInsideBoundContur(Vector2 point)
-        {
+            Vector2 nearest = null;
+            double best = distance;
             foreach (Poly2Ex polygon in this.boundContur)
             {
-                int count = 0;
                 foreach (Poly2 contour in polygon.Contours)
                 {
-                    if (contour.IsPointInside(point))
+                    for (int i = 0; i < contour.Points.Count; i++)
                     {
-                        count++;
+                        Vector2 a = contour.Points[i];
+                        Vector2 b = contour.Points[(i + 1) % contour.Points.Count];
+                        double dx = b.x - a.x, dy = b.y - a.y, len2 = dx * dx + dy * dy;
+                        double t = len2 > 0.0 ? Math.Max(0.0, Math.Min(1.0, ((point.x - a.x) * dx + (point.y - a.y) * dy) / len2)) : 0.0;
+                        Vector2 foot = new Vector2(a.x + t * dx, a.y + t * dy);
+                        if (point.GetDistanceTo(foot) <= best)
+                        {
+                            best = point.GetDistanceTo(foot);
+                            nearest = foot;
+                        }
                     }
                 }
-                if (count % 2 == 1)
-                {
-                    return true;
-                }
             }
-            return false;
+            return nearest;
         }
 
         /// <summary>The U-value sections on the detail's foil (the same list the FEM input reads).</summary>
