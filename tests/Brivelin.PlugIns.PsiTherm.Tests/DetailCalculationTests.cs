@@ -275,6 +275,116 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             }
         }
 
+        // After the calculation each boundary line keeps its heat flow and its number, which the boundary legend and
+        // the boundary's lettering show: 25 / 2.37 W/m into the wall inside, out of it outside (the lines handed to the
+        // mesh lay 0.5 mm off the boundaries, so no line was found again: the legend showed no flows).
+        [Fact]
+        public void BoundariesKeepTheirHeatFlowForTheLegend()
+        {
+            IView view;
+            PsiDetailElement detail = Wall(out view);
+            detail.PsiProps.CalcType = ePsiThermTypeOfCalculation.psiValue;
+            detail.PsiProps.CalcWithFemCalculation = true;
+            detail.ExternCalc(view, false);
+
+            foreach (BoundaryElement boundary in detail.GetBoundaryElements())
+            {
+                double sign = boundary.Polygon.Points[0].x < 0.15 ? 1.0 : -1.0;	// inside at x = 0
+                Assert.Equal(sign * 25.0 / 2.37, boundary.GetHeatFlows()[0], 3);
+                Assert.NotEqual("", boundary.GetLetterings()[0]);
+            }
+        }
+
+        // The boundary legend tool (a one-point tool, as the colour bar's and the material legend's) places its legend
+        // at the point it takes, on the detail (it waited for a result the one-point tool never gives: no legend came).
+        [Fact]
+        public void BoundaryLegendToolPlacesItsLegend()
+        {
+            IView view;
+            PsiDetailElement detail = Wall(out view);
+            Brivelin.CyCore.Tools.Tool tool = new Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend.ToolBoundaryLegend(detail, detail.Document,
+                view.ActiveFoil, "legend", Brivelin.CyCore.Tools.Tool.ExclusiveMode.singleActive);
+            detail.Document.ToolStack.Push(tool, true);
+            tool.CurrentTransferPoint = new Vector3(0.5, 0.5, 0);
+            tool.TransferPoint();
+
+            var legend = Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend.BoundaryLegendElement.Find(view.ViewMap.ViewFoil);
+            Assert.NotNull(legend);
+            Assert.Same(detail, legend.ParentObj);
+            Assert.Equal(0.5, legend.Transformation.ExtractTranslate().x, 6);
+        }
+
+        static AECMaterial Material(string name, double lambda, double density, double mu)
+        {
+            AECMaterialData data = new AECMaterialData(name);
+            data.ThermalConductivity = lambda;
+            data.RawDensity = density;
+            data.DiffusionResistanceMin = data.DiffusionResistanceMax = mu;
+            return new AECMaterial(data);
+        }
+
+        // The U-value section page hands the section's layers and its Rsi/Rse to its Glaser diagram under the page's
+        // DIN 4108-3 climate: 10 cm insulation inside 2 cm of a tight board condenses 8.34 kg/m² (by hand, as in
+        // GlaserDiagramTests). The page could not be built: its layout resources were in no file.
+        [Fact]
+        public void UValueSectionPageShowsTheSectionsGlaserDiagram()
+        {
+            UValueSectionProperties section = new UValueSectionProperties(typeof(UValueSectionElement), 0) { Rsi = 0.25, Rse = 0.04 };
+            section.LayerList.Add(new UValueSectionLayer(Material("Insulation", 0.04, 30, 1), 0.10));
+            section.LayerList.Add(new UValueSectionLayer(Material("Board", 0.2, 600, 100), 0.02));
+            using (var page = new Brivelin.PlugIns.PsiTherm.Elements.Pages.UValueSectionPage())
+            using (var form = new System.Windows.Forms.Form())
+            {
+                page.SetDataReference(section);
+                form.Controls.Add(page);
+                form.Show();
+                page.PerformLayout();
+                Assert.Equal(8.344, Find<Brivelin.Glaserdiagramm.GlaserControl>(page).Tauwasser, 2);
+            }
+        }
+
+        class LegendPage : Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend.MaterialLegendPage
+        {
+            public void Transfer(bool toData) { UpdateDialogData(toData); }
+        }
+
+        // The material legend page shows the legend's sizes and writes them back (its controls were never built, as
+        // the colour bar's, boundary legend's and temperature label's pages: no constructor called InitializeComponent).
+        [Fact]
+        public void MaterialLegendPageTakesTheLegendsSizesBack()
+        {
+            var legend = new Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend.MaterialLegendProperties(typeof(Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend.MaterialLegendElement), 0);
+            legend.TextSize = 0.7;
+            using (LegendPage page = new LegendPage())
+            {
+                page.SetDataReference(legend);
+                page.Transfer(false);
+                legend.TextSize = 5;
+                page.Transfer(true);
+            }
+            Assert.Equal(0.7, legend.TextSize, 6);
+        }
+
+        class DetailPage : Brivelin.PlugIns.PsiTherm.Elements.Pages.PsiDetailPage
+        {
+            public void Transfer(bool toData) { UpdateDialogData(toData); }
+        }
+
+        // The detail's property page hands the detail's settings to its main control (the page could not be built: its
+        // layout resources were in no file).
+        [Fact]
+        public void DetailPageShowsTheDetailsSettingsInItsMainControl()
+        {
+            PsiDetailProperties props = new PsiDetailProperties(typeof(PsiDetailElement), 0);
+            props.RemarkText1 = "eaves";
+            using (DetailPage page = new DetailPage())
+            {
+                page.SetDataReference(props);
+                page.Transfer(false);
+                Assert.Equal("eaves", page.Controls.Find("mTextRemark1", true)[0].Text);
+            }
+        }
+
         // The XML report written when saving (WriteXmlOutput over the document's details): the calculated wall with
         // its results and the pictures file beside it (a result element named with '%' once failed every detail).
         [Fact]
