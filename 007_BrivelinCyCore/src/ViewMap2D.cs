@@ -46,6 +46,7 @@ namespace Brivelin.CyCore
 		private  bool                   _isInPrintPreview = false;
 		private  BBox2					_clipBox = null;
 		private  Rectangle				_clipRect;
+		private  SizeF					_printDpi;
 		private	 DINLineStyleTable		_lineStyleTable;
 
 		protected Dictionary<BaseObject, HookInformation> objHookInfos = new Dictionary<BaseObject, HookInformation>();
@@ -764,6 +765,8 @@ namespace Brivelin.CyCore
 					e.Graphics.PixelOffsetMode = PixelOffsetMode.HighQuality;
 					e.Graphics.SmoothingMode   = SmoothingMode.HighQuality;
 					e.Graphics.PageUnit        = GraphicsUnit.Pixel;
+					// Mono's preview page is in hundredths of an inch (its Graphics tells the screen's dpi); the page was set up in printer pixels
+					if (e.Graphics.DpiX != _printDpi.Width) e.Graphics.ScaleTransform(100f / _printDpi.Width, 100f / _printDpi.Height, MatrixOrder.Append);
 					e.Graphics.SetClip(_clipRect);
 					DrawAll(e.Graphics, _clipRect);
 					e.Graphics.Flush(FlushIntention.Flush);
@@ -788,6 +791,7 @@ namespace Brivelin.CyCore
 			{
 				int dpiX = (int)e.Graphics.DpiX;
 				int dpiY = (int)e.Graphics.DpiY;
+				_printDpi = new SizeF(dpiX, dpiY);
 				RectangleF printableArea = e.PageSettings.PrintableArea;
 				if (printableArea.IsEmpty) printableArea = e.PageSettings.Bounds;	// Mono reports no printable area: the whole page
 				if (e.PageSettings.Landscape && printableArea.Width < printableArea.Height)
