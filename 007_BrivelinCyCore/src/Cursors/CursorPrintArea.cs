@@ -7,15 +7,17 @@ using System.Drawing;
 namespace Brivelin.CyCore.Cursors
 {
 	/// <summary>
-	/// Shows the frame of the print area, min to max, with its first corner at the pointer in 2D
-	/// views. Other views draw nothing.
+	/// Shows the frame of the print area, min to max from the pointer (the area ToolPrintArea prints),
+	/// in 2D views. Other views draw nothing.
 	/// </summary>
 	public class CursorPrintArea: Cursor
 	{
+		private readonly Vector2 min;
 		private readonly Vector2 size;
 
 		public CursorPrintArea(Tool Tool, Vector2 min, Vector2 max) : base(Tool)
 		{
+			this.min = min;
 			size = new Vector2(max.x - min.x, max.y - min.y);
 			drawFlags = CursorDrawingFlags.None;
 		}
@@ -27,7 +29,7 @@ namespace Brivelin.CyCore.Cursors
 				return;
 
 			Lines3DClear();
-			Vector2 v = map.WorldCtoViewManC(point);
+			Vector2 v = map.WorldCtoViewManC(point) + min;
 			Poly3 p = new Poly3();
 			p.Points.Add(map.ViewManCtoWorldC(v));
 			p.Points.Add(map.ViewManCtoWorldC(new Vector2(v.x + size.x, v.y)));
