@@ -221,9 +221,15 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 return;
             }
             List<double> ownTemperatures = new List<double>();
+            // the room of each solver section (its first line's), the same for every room's run
+            Dictionary<int, int> sectionRooms = new Dictionary<int, int>();
             foreach (NE line in this.mesh2D.Boundaries)
             {
                 ownTemperatures.Add(line.go == 1 ? line.gp : line.M);
+                if (!sectionRooms.ContainsKey(line.gr))
+                {
+                    sectionRooms.Add(line.gr, RoomOf(line));
+                }
             }
             try
             {
@@ -242,15 +248,12 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                     Dictionary<int, double> roomFlows = new Dictionary<int, double>();
                     foreach (DraraLio.Fem2DHeat.BoundaryFlowEntry entry in heat.CalcBoundaryFlowList())
                     {
-                        foreach (NE line in this.mesh2D.Boundaries)
+                        int roomOfSection;
+                        if (sectionRooms.TryGetValue(entry.sec, out roomOfSection))
                         {
-                            if (line.gr == entry.sec)
-                            {
-                                double flow;
-                                roomFlows.TryGetValue(RoomOf(line), out flow);
-                                roomFlows[RoomOf(line)] = flow + entry.q;
-                                break;
-                            }
+                            double flow;
+                            roomFlows.TryGetValue(roomOfSection, out flow);
+                            roomFlows[roomOfSection] = flow + entry.q;
                         }
                     }
                     while (room.HeatFlowList.Count < room.NeigIdList.Count)
