@@ -591,6 +591,8 @@ namespace Brivelin.CyApp
             Application.ReadGlobalDefaults();
 
             IOManager.UpdateSupportedFileTypes();
+            // The catalog lists the files of the types known now (its filter is the registry's list).
+            InitializeCatalogDirectories();
 
             InitializeApplicationMRU();
 

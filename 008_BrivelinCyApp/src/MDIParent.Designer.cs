@@ -173,6 +173,7 @@ namespace Brivelin.CyApp
 			((ISupportInitialize)this.MainToolbarsManager).BeginInit();
 			((ISupportInitialize)this.mDockManager).BeginInit();
 			((ISupportInitialize)this.mTabbedMdiManager).BeginInit();
+			((ISupportInitialize)this.mCatalog).BeginInit();
 			this.SuspendLayout();
 
 			// image lists (the pictures are not in the sources: blank placeholders)
@@ -390,6 +391,7 @@ namespace Brivelin.CyApp
 			((ISupportInitialize)this.MainToolbarsManager).EndInit();
 			((ISupportInitialize)this.mDockManager).EndInit();
 			((ISupportInitialize)this.mTabbedMdiManager).EndInit();
+			((ISupportInitialize)this.mCatalog).EndInit();
 			this.ResumeLayout(false);
 		}
 

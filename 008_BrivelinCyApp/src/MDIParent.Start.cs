@@ -37,15 +37,14 @@ namespace Brivelin.CyApp
 
 		/// <summary>
 		/// Runs after construction, before the message loop: title, icon and background, the
-		/// cultures menu, the catalog folders, the document viewer and the pipe listener that
-		/// opens files other programs hand over (HandleLoaded then loads the saved toolbars and
-		/// recent files).
+		/// cultures menu, the document viewer and the pipe listener that opens files other
+		/// programs hand over (HandleLoaded then loads the saved toolbars and recent files, and
+		/// sets the catalog folders once the loadable file types are known).
 		/// </summary>
 		internal void PostInitialize()
 		{
 			_InitDocumentFormUIFromStorage();
 			_AddCulturesListToToolbarMenu();
-			InitializeCatalogDirectories();
 			RegisterDrawManagerToolbox();
 			_CreateMDIWinPipeListener();
 			this.FormClosed += new FormClosedEventHandler(this.OnClosedMDIParent);

@@ -501,6 +501,7 @@ namespace Brivelin.CyCatalog
 			// Clears the flag first, so the single refresh here covers every property set between
 			// BeginInit and EndInit.
 			suppressUpdate = false;
+			applyActiveCategoryVisibility();
 			onCatalogInvalidate();
 		}
 		#endregion
@@ -1883,6 +1884,14 @@ namespace Brivelin.CyCatalog
 			//
 			// Preparations!!!
 			//
+			applyActiveCategoryVisibility();
+		}
+
+		/// <summary>
+		/// Shows the controls of the active category and hides the others.
+		/// </summary>
+		private void applyActiveCategoryVisibility()
+		{
 			((Control)listView).Visible = ( activeCategory == ActiveCategory.Catalog );
 
 
