@@ -1422,7 +1422,7 @@ namespace Brivelin.CyCore
 
 			// The four fixed registries are tested before the registered categories, so these
 			// standard types are accepted without walking the category list.
-			if ( IOManager.IORegistry[CyFileType.Mesh].IsSupportedFileType(fileName)
+			if ( IOManager.IORegistry[CyFileType.Object].IsSupportedFileType(fileName)
 				|| IOManager.IORegistry[CyFileType.Texture].IsSupportedFileType(fileName)
 				|| IOManager.IORegistry[CyFileType.Material].IsSupportedFileType(fileName)
 				|| IOManager.IORegistry[CyFileType.Part].IsSupportedFileType(fileName) )
@@ -1509,7 +1509,7 @@ namespace Brivelin.CyCore
 					ISceneNode newNode = null;
 					#region node type determination
 					// mesh files are loaded as node, their info chunk determines the tool type
-					if ( fileType == CyFileType.Mesh )
+					if ( fileType == CyFileType.Object )
 					{
 						// A mesh file is loaded as a scene node so that its info chunk can choose
 						// a specialised placement tool. Failing to load it throws, and the
