@@ -833,7 +833,7 @@ namespace Brivelin.CyCatalog
 			//
 			if ((suppressedDialogFlags & SuppressedDialogFlags.Textures) == SuppressedDialogFlags.Textures)
 			{
-				if (IOManager.GetTypeOfFile(inArguments.Item.FileName) == CyFileType.Image)
+				if (IOManager.GetTypeOfFile(inArguments.Item.FileName) == CyFileType.Texture)
 				{
 					return;
 				}
@@ -1934,7 +1934,7 @@ namespace Brivelin.CyCatalog
 				}
 			}
 			else
-			if (auxFileType == CyFileType.Image)
+			if (auxFileType == CyFileType.Texture)
 			{
 				InfoTexture etd = new InfoTexture(inFilePath, inFileName, listView.GetCurrentImageData(listView, inFilePath));
 				// Image changes made in the dialog are passed on to the list through
@@ -2445,7 +2445,7 @@ namespace Brivelin.CyCatalog
 				case CatalogCategoryType.Textures:
 				case CatalogCategoryType.Symbols2D:
 				case CatalogCategoryType.Backgrounds:
-					return IOManager.IORegistry[CyFileType.Image].LoadableFileTypes;
+					return IOManager.IORegistry[CyFileType.Texture].LoadableFileTypes;
 				case CatalogCategoryType.Materials:
 					return IOManager.IORegistry[CyFileType.Material].LoadableFileTypes;
 				case CatalogCategoryType.Scripts:

@@ -1,5 +1,7 @@
-// Stand-in for Infragistics.Win.UltraWinDock: dockable panes. An open pane shows its control in a panel docked to the
-// host's edge given by its dock area (the open panes of one area one below the other); a closed pane shows nothing.
+// Stand-in for Infragistics.Win.UltraWinDock: dockable panes. An open pane shows its control in its window (a panel),
+// in a panel docked to the host's edge given by its dock area (the open panes of one area one below the other); a closed
+// pane shows nothing. As in the docking layout, a pane control's Parent is its window and Parent.Parent the docked
+// area, whose width a control may set.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -31,6 +33,7 @@ namespace Infragistics.Win.UltraWinDock
     {
         private bool closed;
         internal DockAreaPane Area;
+        internal DockableWindow Window;
         public DockableControlPane() { }
         public DockableControlPane(Guid key, Guid parentKey, int floatingIndex, Guid dockedParentKey, int dockedIndex) { Key = key; }
         public Control Control { get; set; }
@@ -112,14 +115,18 @@ namespace Infragistics.Win.UltraWinDock
                             : area.DockedLocation == DockedLocation.DockedTop ? DockStyle.Top : DockStyle.Bottom;
                         HostControl.Controls.Add(area.Host);
                     }
+                    if (pane.Window == null) pane.Window = new DockableWindow { Owner = this };
                     pane.Control.Dock = DockStyle.Fill;
-                    if (pane.Control.Parent != area.Host) area.Host.Controls.Add(pane.Control);
+                    if (pane.Control.Parent != pane.Window) pane.Window.Controls.Add(pane.Control);
+                    if (pane.Window.Parent != area.Host) area.Host.Controls.Add(pane.Window);
                     pane.Control.Visible = true;
+                    pane.Window.Visible = true;
                     area.Host.Visible = true;
                 }
                 else
                 {
                     pane.Control.Visible = false;
+                    if (pane.Window != null) pane.Window.Visible = false;
                     if (area.Host != null)
                     {
                         bool any = false;
@@ -132,10 +139,10 @@ namespace Infragistics.Win.UltraWinDock
             foreach (var area in DockAreas)
             {
                 if (area.Host == null) continue;
-                var shown = area.Panes.FindAll(p => p is DockableControlPane c && visible && !c.Closed && c.Control != null && c.Control.Parent == area.Host);
+                var shown = area.Panes.FindAll(p => p is DockableControlPane c && visible && !c.Closed && c.Control != null && c.Window != null && c.Window.Parent == area.Host);
                 for (int i = 0; i < shown.Count; i++)
                 {
-                    var control = ((DockableControlPane)shown[i]).Control;
+                    var control = ((DockableControlPane)shown[i]).Window;
                     bool last = i == shown.Count - 1;
                     control.Dock = last ? DockStyle.Fill : DockStyle.Top;
                     if (!last) control.Height = area.Host.Height / shown.Count;

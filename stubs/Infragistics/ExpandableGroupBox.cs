@@ -67,6 +67,14 @@ namespace Infragistics.Win.Misc
                 ExpandedStateChanged?.Invoke(this, System.EventArgs.Empty);
             }
         }
+
+        /// <summary>A click on the header collapses or expands the box, as its expansion indicator does.</summary>
+        protected override void OnMouseUp(MouseEventArgs e)
+        {
+            base.OnMouseUp(e);
+            if (e.Button == MouseButtons.Left && e.Y < Font.Height + 8)
+                Expanded = !Expanded;
+        }
     }
 
     public enum GroupBoxExpansionIndicator { Default, None, Near, Far, Expanded }
