@@ -150,7 +150,7 @@ namespace Brivelin.Preview {
 			snapRootNode.Name = ResourceHelper.GetString( "" );
 			scene.AddObject( snapRootNode );
 
-			renderer = SceneManager.CreateRenderer( "" );
+			renderer = SceneManager.CreateRenderer( A.LN.L( 9190 ) );	// the name the plain renderer factory (A.RendererFactory) gives itself
 			renderer.BackgroundColor = new Color4( this.BackColor );
 
 			camera = SceneManager.CreateCameraNode();
