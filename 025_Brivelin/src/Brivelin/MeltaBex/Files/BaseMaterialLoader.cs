@@ -39,7 +39,7 @@ namespace Brivelin.MeltaBex.Files
             int nLoaderIndex;
             //
             nLoaderIndex = _SupportedFileTypes.Add(new FileTypeDescription(
-                ResourceHelper.GetString("string.MaterialName"), "string.MaterialExtension"));
+                ResourceHelper.GetString("string.MaterialName"), "string.MaterialExtension", "cym"));
         }
         /// <summary>
         /// Implement this to note who is who.

@@ -41,7 +41,7 @@ namespace Brivelin.MeltaBex.Files
         {
             // Registers the material file type as the only supported type.
             base.SupportedFileTypes.Add(
-                new FileTypeDescription( ResourceHelper.GetString("string.MaterialName"), "string.MaterialExtension" ) );
+                new FileTypeDescription( ResourceHelper.GetString("string.MaterialName"), "string.MaterialExtension", "cym" ) );
         }
         //
 
