@@ -1,5 +1,6 @@
 using System;
 using Brivelin.CyAEC.Materials;
+using Brivelin.PrilaZo.IO;
 using Xunit;
 
 namespace Brivelin.CyAEC.Tests
@@ -45,6 +46,28 @@ namespace Brivelin.CyAEC.Tests
             user.Materials.Remove(material);
             database.WriteDatabase();
             Assert.Null(Reread().FindMaterial(name));
+        }
+
+        [Fact]
+        public void AUserMaterialKeepsAShippedVisualMaterialAndLoadsIt()
+        {
+            AECMaterialDatabase database = AECManager.MaterialDatabase;
+            string name = "test material " + Guid.NewGuid().ToString("N");
+            AECMaterial material = new AECMaterial(new AECMaterialData(name));
+            // a visual material shipped under Catalog/Materials, kept relative to the material paths
+            // as the editor's file dialog keeps it
+            string file = System.IO.Path.Combine(Brivelin.PrilaZo.GlobalConfig.CatalogPath, "Materials", "Concrete.cym");
+            material.VisuMaterialFile = IOManager.IORegistry[CyFileType.Material].DefaultPaths.GetRelativePath(file);
+            AECMaterialCategory user = database.Root.Children[0];
+            user.Materials.Add(material);
+
+            database.WriteDatabase();
+            AECMaterial found = Reread().FindMaterial(name);
+            user.Materials.Remove(material);
+            database.WriteDatabase();
+
+            Assert.Equal(material.VisuMaterialFile, found.VisuMaterialFile);
+            Assert.Equal("Concrete", found.VisuMaterial.Name);
         }
 
         [Fact]
