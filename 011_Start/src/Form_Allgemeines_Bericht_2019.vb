@@ -8,6 +8,48 @@ Partial Public Class Form_Allgemeines_Bericht_2019
     'Wird vom Windows Form-Designer benötigt.
     Private components As System.ComponentModel.IContainer
 
+    Private Sub Form_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+        Try
+
+            Select Case My.Settings.Sprache
+                Case 1
+                    VB_Version.VorlagenPfad = My.Application.Info.DirectoryPath + "\Vorlagen"
+                Case 2
+                    VB_Version.VorlagenPfad = My.Application.Info.DirectoryPath + "\Vorlagen\en-GB"
+                Case 3
+                    VB_Version.VorlagenPfad = My.Application.Info.DirectoryPath + "\Vorlagen\pl-pl"
+            End Select
+
+            ' The stored report (its temp DOCX), else the language's template; without either the report starts
+            ' empty.
+            Dim Datei = VB_Version.VorlagenPfad + "\Bericht.docx"
+            Dim DateiTMP = VB_Version.TempPfad + VB_Allgemein.Bericht_Datei + ".docx"
+            If VB_Allgemein.Bericht_Datei <> "" AndAlso IO.File.Exists(DateiTMP) Then
+                RichEditControl1.LoadDocument(DateiTMP, DevExpress.XtraRichEdit.DocumentFormat.OpenXml)
+            ElseIf IO.File.Exists(Datei) Then
+                RichEditControl1.LoadDocument(Datei, DevExpress.XtraRichEdit.DocumentFormat.OpenXml)
+            End If
+
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' Leaving the editor keeps the report: a new Bericht_Datei names the DOCX that Form_Load reopens and the PDF
+    ''' beside it that the printout appends; saving the project packs both.
+    ''' </summary>
+    Private Sub Button_Beenden_ItemClick(ByVal sender As Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles Button_Beenden.ItemClick
+        VB_Allgemein.Bericht_Datei = Guid.NewGuid.ToString() + ".Bericht"
+        Dim Datei = VB_Version.TempPfad + VB_Allgemein.Bericht_Datei + ".docx"
+        Dim PDF = VB_Version.TempPfad + VB_Allgemein.Bericht_Datei + ".pdf"
+        RichEditControl1.SaveDocument(Datei, DevExpress.XtraRichEdit.DocumentFormat.OpenXml)
+        RichEditControl1.ExportToPdf(PDF)
+        Me.Close()
+    End Sub
+
     Friend WithEvents AddParagraphsToTableOfContentItem1 As DevExpress.XtraRichEdit.UI.AddParagraphsToTableOfContentItem
     Friend WithEvents AddSpacingAfterParagraphItem1 As DevExpress.XtraRichEdit.UI.AddSpacingAfterParagraphItem
     Friend WithEvents AddSpacingBeforeParagraphItem1 As DevExpress.XtraRichEdit.UI.AddSpacingBeforeParagraphItem

@@ -151,7 +151,7 @@ Partial Public Class Form_Drucken
                                     ' A missing temp file falls back to the Material resource
                                     ' instead of failing the whole report.
                                     If File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureHatched) Then
-                                        Bild3D = Bitmap.FromFile(VB_Version.TempPfad & "\" & .SystemPictures.PictureHatched)
+                                        Bild3D = Bitmap.FromFile(IO.Path.Combine(VB_Version.TempPfad, .SystemPictures.PictureHatched))
                                     Else
                                         Bild3D = My.Resources.Material
                                     End If
@@ -160,7 +160,7 @@ Partial Public Class Form_Drucken
 
                                     Dim Bild_Bauteil As Bitmap
                                     If File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureBoundary) Then
-                                        Bild_Bauteil = Bitmap.FromFile(VB_Version.TempPfad & "\" & .SystemPictures.PictureBoundary)
+                                        Bild_Bauteil = Bitmap.FromFile(IO.Path.Combine(VB_Version.TempPfad, .SystemPictures.PictureBoundary))
                                     Else
                                         Bild_Bauteil = My.Resources.Material
                                     End If
@@ -169,7 +169,7 @@ Partial Public Class Form_Drucken
 
                                     Dim Bild_Isotherm As Bitmap
                                     If File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureIsotherm) Then
-                                        Bild_Isotherm = Bitmap.FromFile(VB_Version.TempPfad & "\" & .SystemPictures.PictureIsotherm)
+                                        Bild_Isotherm = Bitmap.FromFile(IO.Path.Combine(VB_Version.TempPfad, .SystemPictures.PictureIsotherm))
                                     Else
                                         Bild_Isotherm = My.Resources.Material
                                     End If

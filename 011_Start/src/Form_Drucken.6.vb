@@ -40,7 +40,7 @@ Partial Public Class Form_Drucken
                 ' Scale_Print is divided by 10 before it is passed on, so a setting of 10 gives a
                 ' factor of 1.0 and 5 gives 0.5. Image.FromFile keeps the file locked until the
                 ' image is disposed.
-                Bild_Struktur = Scale_Bitmap(System.Drawing.Image.FromFile(VB_Version.TempPfad & "\" & .SystemPictures.PictureBoundary), VB_Version.Scale_Print / 10)
+                Bild_Struktur = Scale_Bitmap(System.Drawing.Image.FromFile(IO.Path.Combine(VB_Version.TempPfad, .SystemPictures.PictureBoundary)), VB_Version.Scale_Print / 10)
             Else
                 ' If the picture file is missing, the stock Material picture is used, so the item
                 ' never receives an empty picture.
@@ -52,7 +52,7 @@ Partial Public Class Form_Drucken
         'Gradient
         With VB_Waermebruecke(Bauteilnummer)
             If System.IO.File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureGradient) Then
-                Bild_Gradient = Scale_Bitmap(System.Drawing.Image.FromFile(VB_Version.TempPfad & "\" & .SystemPictures.PictureGradient), VB_Version.Scale_Print / 10)
+                Bild_Gradient = Scale_Bitmap(System.Drawing.Image.FromFile(IO.Path.Combine(VB_Version.TempPfad, .SystemPictures.PictureGradient)), VB_Version.Scale_Print / 10)
             Else
                 Bild_Gradient = My.Resources.Material
             End If
@@ -62,7 +62,7 @@ Partial Public Class Form_Drucken
         'Schraffur
         With VB_Waermebruecke(Bauteilnummer)
             If System.IO.File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureHatched) Then
-                Bild_Schraffur = Scale_Bitmap(System.Drawing.Image.FromFile(VB_Version.TempPfad & "\" & .SystemPictures.PictureHatched), VB_Version.Scale_Print / 10)
+                Bild_Schraffur = Scale_Bitmap(System.Drawing.Image.FromFile(IO.Path.Combine(VB_Version.TempPfad, .SystemPictures.PictureHatched)), VB_Version.Scale_Print / 10)
             Else
                 Bild_Schraffur = My.Resources.Material
             End If
@@ -72,7 +72,7 @@ Partial Public Class Form_Drucken
         'Waermefluss
         With VB_Waermebruecke(Bauteilnummer)
             If System.IO.File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureHeatFlow) Then
-                Bild_Waermefluss = Scale_Bitmap(System.Drawing.Image.FromFile(VB_Version.TempPfad & "\" & .SystemPictures.PictureHeatFlow), VB_Version.Scale_Print / 10)
+                Bild_Waermefluss = Scale_Bitmap(System.Drawing.Image.FromFile(IO.Path.Combine(VB_Version.TempPfad, .SystemPictures.PictureHeatFlow)), VB_Version.Scale_Print / 10)
             Else
                 Bild_Waermefluss = My.Resources.Material
             End If
@@ -82,7 +82,7 @@ Partial Public Class Form_Drucken
         'Isothermen
         With VB_Waermebruecke(Bauteilnummer)
             If System.IO.File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureIsotherm) Then
-                Bild_Isothermen = Scale_Bitmap(System.Drawing.Image.FromFile(VB_Version.TempPfad & "\" & .SystemPictures.PictureIsotherm), VB_Version.Scale_Print / 10)
+                Bild_Isothermen = Scale_Bitmap(System.Drawing.Image.FromFile(IO.Path.Combine(VB_Version.TempPfad, .SystemPictures.PictureIsotherm)), VB_Version.Scale_Print / 10)
             Else
                 Bild_Isothermen = My.Resources.Material
             End If
@@ -92,7 +92,7 @@ Partial Public Class Form_Drucken
         'TemTable
         With VB_Waermebruecke(Bauteilnummer)
             If System.IO.File.Exists(VB_Version.TempPfad & "\" & .SystemPictures.PictureTemTable) Then
-                Bild_TemTable = Scale_Bitmap(System.Drawing.Image.FromFile(VB_Version.TempPfad & "\" & .SystemPictures.PictureTemTable), VB_Version.Scale_Print / 10)
+                Bild_TemTable = Scale_Bitmap(System.Drawing.Image.FromFile(IO.Path.Combine(VB_Version.TempPfad, .SystemPictures.PictureTemTable)), VB_Version.Scale_Print / 10)
             Else
                 Bild_TemTable = My.Resources.Material
             End If
@@ -281,7 +281,7 @@ Partial Public Class Form_Drucken
                             If .GUID <> "" Then
                                 Dim tempPic As Bitmap
                                 If System.IO.File.Exists(VB_Version.TempPfad & "\" & .PictureMaterial) Then
-                                    tempPic = System.Drawing.Image.FromFile(VB_Version.TempPfad & "\" & .PictureMaterial)
+                                    tempPic = System.Drawing.Image.FromFile(IO.Path.Combine(VB_Version.TempPfad, .PictureMaterial))
                                 Else
                                     tempPic = My.Resources.Material
                                 End If
@@ -394,7 +394,7 @@ Partial Public Class Form_Drucken
                 Dim picture As Drawing.Bitmap = Nothing
 
                 If System.IO.File.Exists(VB_Version.TempPfad & "\" & .L2dCalculation.Picture) Then
-                    picture = System.Drawing.Image.FromFile(VB_Version.TempPfad & "\" & .L2dCalculation.Picture)
+                    picture = System.Drawing.Image.FromFile(IO.Path.Combine(VB_Version.TempPfad, .L2dCalculation.Picture))
                 Else
                     picture = My.Resources.Material
                 End If
@@ -412,7 +412,7 @@ Partial Public Class Form_Drucken
             With VB_Waermebruecke(Bauteilnummer).L2dCalculation.l2dMatrix.L2dMatrixHeader
                 Dim Picture As Drawing.Bitmap
                 If System.IO.File.Exists(VB_Version.TempPfad & "\" & .Picture) Then
-                    Picture = System.Drawing.Image.FromFile(VB_Version.TempPfad & "\" & .Picture)
+                    Picture = System.Drawing.Image.FromFile(IO.Path.Combine(VB_Version.TempPfad, .Picture))
                 Else
                     Picture = My.Resources.Material
                 End If
@@ -429,7 +429,7 @@ Partial Public Class Form_Drucken
                 If .Picture <> "" Then
                     Dim Picture As Drawing.Bitmap
                     If System.IO.File.Exists(VB_Version.TempPfad & "\" & .Picture) Then
-                        Picture = System.Drawing.Image.FromFile(VB_Version.TempPfad & "\" & .Picture)
+                        Picture = System.Drawing.Image.FromFile(IO.Path.Combine(VB_Version.TempPfad, .Picture))
                     Else
                         Picture = My.Resources.Material
                     End If

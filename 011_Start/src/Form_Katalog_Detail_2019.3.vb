@@ -48,6 +48,8 @@ Partial Public Class Form_Katalog_Detail_2019
                         .Psi_Manuell = Text_Psi.Text
                         .Psi_Referenz = Text_Psi_Referenz.Text
                         .Kategorie = Text_Kategorie.Text
+                        .Gleichwertigkeit.Bauelement_Referenzwert_Ersatz = .Psi_Referenz
+                        .Gleichwertigkeit.Kategorie_Beiblatt = .Kategorie
 
                         .Variante_0 = Switch_Variante_0.Value
                         .Variante_1 = Switch_Variante_1.Value

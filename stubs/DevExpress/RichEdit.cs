@@ -1,10 +1,15 @@
 // Stand-in for DevExpress.XtraRichEdit and DevExpress.XtraEditors: the rich text editor is a Windows Forms rich text
-// box; the bar controller runs the editing commands a rich text box has for the items bound to it.
+// box that loads and saves .docx (the paragraphs' text), rich and plain text and exports its text as a PDF; the bar
+// controller runs the editing commands a rich text box has for the items bound to it.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
+using System.IO;
+using System.IO.Compression;
+using System.Linq;
 using System.Windows.Forms;
+using System.Xml.Linq;
 using DevExpress.XtraBars;
 using DevExpress.XtraRichEdit.UI;
 
@@ -62,7 +67,60 @@ namespace DevExpress.XtraRichEdit
         public Office.DocumentUnit Unit { get; set; }
         public bool LoadDocument(string fileName) { LoadFile(fileName, fileName.EndsWith(".rtf", StringComparison.OrdinalIgnoreCase) ? RichTextBoxStreamType.RichText : RichTextBoxStreamType.PlainText); return true; }
         public void SaveDocument(string fileName) { SaveFile(fileName, RichTextBoxStreamType.RichText); }
+
+        private static readonly XNamespace W = "http://schemas.openxmlformats.org/wordprocessingml/2006/main";
+
+        /// <summary>Loads a document: a .docx (OpenXml) as the text of its paragraphs, one a line; rich or plain text as such.</summary>
+        public bool LoadDocument(string fileName, DocumentFormat format)
+        {
+            if (format != DocumentFormat.OpenXml) { LoadFile(fileName, format == DocumentFormat.Rtf ? RichTextBoxStreamType.RichText : RichTextBoxStreamType.PlainText); return true; }
+            using (var zip = ZipFile.OpenRead(fileName))
+            using (var s = zip.GetEntry("word/document.xml").Open())
+                Lines = XDocument.Load(s).Descendants(W + "p").Select(p => string.Concat(p.Descendants(W + "t").Select(t => t.Value))).ToArray();
+            return true;
+        }
+
+        /// <summary>Saves the document: OpenXml as a .docx of one paragraph a line (its text only), else rich or plain text.</summary>
+        public void SaveDocument(string fileName, DocumentFormat format)
+        {
+            if (format != DocumentFormat.OpenXml) { SaveFile(fileName, format == DocumentFormat.Rtf ? RichTextBoxStreamType.RichText : RichTextBoxStreamType.PlainText); return; }
+            const string package = "http://schemas.openxmlformats.org/package/2006/";
+            var parts = new Dictionary<string, XElement>
+            {
+                ["[Content_Types].xml"] = XElement.Parse("<Types xmlns='" + package + "content-types'><Default Extension='rels' ContentType='application/vnd.openxmlformats-package.relationships+xml'/>"
+                    + "<Default Extension='xml' ContentType='application/xml'/><Override PartName='/word/document.xml' ContentType='application/vnd.openxmlformats-officedocument.wordprocessingml.document.main+xml'/></Types>"),
+                ["_rels/.rels"] = XElement.Parse("<Relationships xmlns='" + package + "relationships'><Relationship Id='rId1' Target='word/document.xml' "
+                    + "Type='http://schemas.openxmlformats.org/officeDocument/2006/relationships/officeDocument'/></Relationships>"),
+                ["word/document.xml"] = new XElement(W + "document", new XAttribute(XNamespace.Xmlns + "w", W), new XElement(W + "body",
+                    Lines.Select(l => new XElement(W + "p", new XElement(W + "r", new XElement(W + "t", new XAttribute(XNamespace.Xml + "space", "preserve"), l))))))
+            };
+            File.Delete(fileName);
+            using (var zip = ZipFile.Open(fileName, ZipArchiveMode.Create))
+                foreach (var part in parts)
+                    using (var s = zip.CreateEntry(part.Key).Open()) part.Value.Save(s);
+        }
+
+        /// <summary>Writes the text as a PDF (stubs/PDF's text writer), a line wider than the page wrapped at a space.</summary>
+        public void ExportToPdf(string fileName)
+        {
+            const int width = 80;
+            var lines = new List<string>();
+            foreach (var line in Lines)
+            {
+                var rest = line;
+                for (int cut; rest.Length > width; rest = rest.Substring(cut).TrimStart())
+                {
+                    cut = rest.LastIndexOf(' ', width);
+                    if (cut <= 0) cut = width;
+                    lines.Add(rest.Substring(0, cut));
+                }
+                lines.Add(rest);
+            }
+            PdfEngine.TextPdf.Write(fileName, lines);
+        }
     }
+
+    public enum DocumentFormat { Undefined, PlainText, Rtf, Html, OpenXml, Mht, WordML, OpenDocument, ePub, Doc }
 }
 
 namespace DevExpress.XtraRichEdit.UI
