@@ -1,6 +1,8 @@
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
+Imports PdfSharp.Pdf.Content
+Imports PdfSharp.Pdf.Content.Objects
 Imports PdfSharp.Pdf.IO
 Imports Xunit
 
@@ -34,18 +36,21 @@ Public Class DruckTests
         Return Ziel.GetType().GetField(Name, Alle).GetValue(Ziel)
     End Function
 
-    ''' <summary>A fresh data and work folder, the project of two GWN bridges loaded by Daten_Laden.</summary>
-    Private Shared Function Projekt_laden() As String
-        Dim Ordner As String = Path.Combine(Path.GetTempPath(), "Start.DruckTests-" & Guid.NewGuid().ToString("N"))
+    ''' <summary>A fresh data and work folder (or the given folder), the project Datei (else one of two GWN bridges)
+    ''' loaded by Daten_Laden.</summary>
+    Private Shared Function Projekt_laden(Optional Datei As String = Nothing, Optional Ordner As String = Nothing) As String
+        If Ordner Is Nothing Then Ordner = Path.Combine(Path.GetTempPath(), "Start.DruckTests-" & Guid.NewGuid().ToString("N"))
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Ordner)
         Modul("Modul_Start").GetMethod("Version_setzen").Invoke(Nothing, Nothing)
         Directory.CreateDirectory(Path.Combine(Ordner, "Temp"))
         Version_aendern("TempPfad", Path.Combine(Ordner, "Temp") & Path.DirectorySeparatorChar)
         Modul("Modul_Variablen").GetMethod("Variablen_Zuruecksetzen").Invoke(Nothing, Nothing)
-        Dim Datei As String = Path.Combine(Ordner, "Projekt.wbp")
-        File.WriteAllText(Datei, "<?xml version=""1.0"" encoding=""utf-8""?><Projekt><Allgemein><AG-001>Testhaus</AG-001></Allgemein>" &
-            "<Waermebruecke Nr=""1""><WB-001>" & Guid.NewGuid().ToString() & "</WB-001><WB-002>Bodenplatte</WB-002><WB-003>True</WB-003><WB-004>GWN</WB-004><WB-006>WB-1</WB-006></Waermebruecke>" &
-            "<Waermebruecke Nr=""2""><WB-001>" & Guid.NewGuid().ToString() & "</WB-001><WB-002>Fenster</WB-002><WB-003>True</WB-003><WB-004>GWN</WB-004><WB-006>WB-2</WB-006></Waermebruecke></Projekt>")
+        If Datei Is Nothing Then
+            Datei = Path.Combine(Ordner, "Projekt.wbp")
+            File.WriteAllText(Datei, "<?xml version=""1.0"" encoding=""utf-8""?><Projekt><Allgemein><AG-001>Testhaus</AG-001></Allgemein>" &
+                "<Waermebruecke Nr=""1""><WB-001>" & Guid.NewGuid().ToString() & "</WB-001><WB-002>Bodenplatte</WB-002><WB-003>True</WB-003><WB-004>GWN</WB-004><WB-006>WB-1</WB-006></Waermebruecke>" &
+                "<Waermebruecke Nr=""2""><WB-001>" & Guid.NewGuid().ToString() & "</WB-001><WB-002>Fenster</WB-002><WB-003>True</WB-003><WB-004>GWN</WB-004><WB-006>WB-2</WB-006></Waermebruecke></Projekt>")
+        End If
         Modul("Modul_Speichern_Laden").GetMethod("Daten_Laden").Invoke(Nothing, {Datei})
         Return Ordner
     End Function
@@ -153,6 +158,59 @@ Public Class DruckTests
             Assert.Equal(2, Ergebnis.PageCount)
             Assert.Equal(2, Ergebnis.Outlines.Count)
             Assert.Equal("Teil 1", Ergebnis.Outlines(1).Title)
+        End Using
+        Directory.Delete(Ordner, True)
+    End Sub
+
+    ''' <summary>The sample project with its picture archive, its two bridges as Beiblatt 2 entries (GWN): maker 17's
+    ''' printout gives a page to GWN bridges (psiValue ones are only rows of the overview).</summary>
+    <Fact>
+    Public Sub Der_Ausdruck_des_Beispielprojekts_hat_je_Bruecke_Zeile_und_Seite()
+        Dim Ordner = Projekt_laden(Path.Combine(AppContext.BaseDirectory, "Daten", "Beispiel.wbp"))
+        Modul("Modul_Speichern_Laden").GetMethod("Bilder_Laden").Invoke(Nothing, {Path.Combine(AppContext.BaseDirectory, "Daten", "Beispiel.wbp.zip")})
+        Dim Bruecken = CType(Modul("Modul_Variablen").GetField("VB_Waermebruecke").GetValue(Nothing), Array)
+        For Nr = 1 To 2
+            Dim Box As ValueType = CType(Bruecken.GetValue(Nr), ValueType)
+            Box.GetType().GetField("CalcType").SetValue(Box, "GWN")
+            Bruecken.SetValue(Box, Nr)
+        Next
+        Dim Druck = Drucken("US", "WB")
+        Dim Ausgaben = CType(Feld(Druck, "Datei_Ausgabe"), String())
+        Dim Uebersicht = File.ReadAllText(Ausgaben.First(Function(A) A IsNot Nothing AndAlso A.Contains("Druck_Waermebruecken_GWN_Anh_A_")))
+        Assert.Contains("Sockel", Uebersicht)
+        Assert.Contains("Fenster", Uebersicht)
+        Dim Seiten = Ausgaben.Where(Function(A) A IsNot Nothing AndAlso A.Contains("Druck_GWN_Anh_A_")).Select(Function(A) File.ReadAllText(A)).ToArray()
+        Assert.Equal(2, Seiten.Length)
+        Assert.Contains("Wärmebrücke 1: Sockel", Seiten(0))
+        Assert.Contains("Wärmebrücke 2: Fenster", Seiten(1))
+        Directory.Delete(Ordner, True)
+    End Sub
+
+    ''' <summary>A report typed in the editor and kept on leaving it is packed with the saved project, opens again
+    ''' from the reloaded one and is the printout's last page.</summary>
+    <Fact>
+    Public Sub Der_Bericht_aus_dem_Editor_steht_im_gespeicherten_Projekt_und_im_Ausdruck()
+        Dim Ordner = Projekt_laden()
+        Dim Editor As New Start.Form_Allgemeines_Bericht_2019()
+        Editor.Show()
+        CType(Feld(Editor, "_RichEditControl1"), RichTextBox).Text = "Bericht zum Testhaus"
+        CType(Feld(Editor, "_Button_Beenden"), DevExpress.XtraBars.BarItem).PerformClick()
+
+        Dim Datei As String = Path.Combine(Ordner, "Gespeichert.wbp")
+        Modul("Modul_Speichern_Laden").GetMethod("Daten_Speichern").Invoke(Nothing, {Datei})
+        Modul("Modul_Speichern_Laden").GetMethod("Bilder_Speichern").Invoke(Nothing, {Datei & ".zip"})
+        Directory.Delete(Path.Combine(Ordner, "Temp"), True)
+        Projekt_laden(Datei, Ordner)
+        Modul("Modul_Speichern_Laden").GetMethod("Bilder_Laden").Invoke(Nothing, {Datei & ".zip"})
+        Using Wieder As New Start.Form_Allgemeines_Bericht_2019()
+            Wieder.Show()
+            Assert.Equal("Bericht zum Testhaus", CType(Feld(Wieder, "_RichEditControl1"), RichTextBox).Text)
+        End Using
+
+        Drucken("BT")
+        Using Pdf = PdfReader.Open(Directory.GetFiles(Path.Combine(Ordner, "Temp"), "Ausgabe_*.pdf").Single(), PdfDocumentOpenMode.ReadOnly)
+            Dim Inhalt = ContentReader.ReadContent(Pdf.Pages(Pdf.PageCount - 1))
+            Assert.Contains("Bericht zum Testhaus", Inhalt.OfType(Of COperator)().SelectMany(Function(O) O.Operands.OfType(Of CString)()).Select(Function(T) T.Value))
         End Using
         Directory.Delete(Ordner, True)
     End Sub

@@ -133,4 +133,32 @@ Public Class KatalogTests
         Assert.Equal("", Wert(2, "GUID"))
     End Sub
 
+    <Fact>
+    Public Sub Referenzwert_und_Kategorie_des_Katalog_2019_Details_stehen_in_der_Uebersicht()
+        Dim Ordner As String = IO.Path.Combine(IO.Path.GetTempPath(), "Start.KatalogTests-" & Guid.NewGuid().ToString("N"))
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Ordner)
+        App.GetType("Start.Modul_Start", True).GetMethod("Version_setzen").Invoke(Nothing, Nothing)
+        App.GetType("Start.Modul_Variablen", True).GetMethod("Variablen_Zuruecksetzen").Invoke(Nothing, Nothing)
+        Slot_1_belegen()
+        Using Suche As New Start.Form_Gleichwertig_Suche()
+            Auswaehlen(Suche, "BauteilTreeHolzbauweise")
+            Aufrufen(Suche, "Button_OK_Click", Nothing, EventArgs.Empty)
+        End Using
+        ' The detail of the inserted entry, confirmed with a name and a length.
+        Using Detail As New Start.Form_Katalog_Detail_2019(CStr(Wert(2, "GUID")))
+            Detail.Show()
+            Teil(Detail, "Text_Bezeichnung").Text = "Kellerboden"
+            Teil(Detail, "Text_Formel").Text = "12"
+            Teil(Detail, "Text_Laenge").Text = "12"
+            Aufrufen(Detail, "Button_OK_Click", Nothing, EventArgs.Empty)
+        End Using
+        Using Uebersicht As New Start.Form_Waermebruecke_Uebersicht()
+            Uebersicht.ListView_Waermebruecken_fuellen()
+            Dim Zeile = CType(Teil(Uebersicht, "ListView1"), ListView).Items.Cast(Of ListViewItem)().Single(Function(Z) Z.Text = "Kellerboden")
+            Assert.Equal("A", Zeile.SubItems(3).Text)
+            Assert.Equal("≤ 0.06 W/(mK)", Zeile.SubItems(4).Text)
+        End Using
+        IO.Directory.Delete(Ordner, True)
+    End Sub
+
 End Class
