@@ -24,7 +24,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             boxCloser.Tick += delegate
             {
                 foreach (System.Windows.Forms.Form form in System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().ToList())
-                    if (form.Modal)
+                    if (form.Modal && !(form is Brivelin.CyGUI.CyFileDialog))
                         form.DialogResult = System.Windows.Forms.DialogResult.No;
             };
             boxCloser.Start();
@@ -63,6 +63,12 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
         private static void Feed(Document doc, Tool tool, params Vector3[] points)
         {
             doc.ToolStack.Push(tool, true);
+            Give(doc, points);
+        }
+
+        /// <summary>Gives the points to the tool on top of the stack as typed coordinates.</summary>
+        private static void Give(Document doc, params Vector3[] points)
+        {
             foreach (Vector3 p in points)
             {
                 Tool top = doc.ToolStack.Peek();
@@ -215,6 +221,115 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
                 .SelectMany(f => f.BaseObjectList.Cast<object>()).OfType<BaseLine>().Where(l => l.StartPoint.y == 0 && l.EndPoint.y == 0).Distinct().ToArray();
             Assert.Equal(new[] { 0.0, 1.0 }, pieces.Select(l => l.StartPoint.x).OrderBy(x => x).ToArray());
             Assert.Equal(new[] { 1.0, 4.0 }, pieces.Select(l => l.EndPoint.x).OrderBy(x => x).ToArray());
+        }
+
+        /// <summary>The program's 2D graphics view (009's project start) with 009's tools and properties registered as the
+        /// plug-in registers them, their defaults read from the user configuration the program ships.</summary>
+        private static IView GraphicsView()
+        {
+            if (Application.BaseProps.FindBaseProperties(typeof(BaseImage), 0) == null)
+            {
+                Brivelin.PrilaZo.GlobalConfig.UserConfig.Categories = new Brivelin.PrilaZo.Configuration.CyConfig(System.IO.Path.Combine(
+                    System.AppDomain.CurrentDomain.BaseDirectory, "User", "defaultConfigFileNameCyConfigCommon_Configuration_Extension")).Categories;
+                new Graphics2D().Initialize(new DalraVelHost());
+            }
+            Application.DocManager.NewDocument(false, null);
+            Document doc = (Document)Application.DocList[Application.DocList.Count - 1];
+            ProjectStartCategorieEventArgs start = new ProjectStartCategorieEventArgs(null, doc, doc.Views[0].ActiveFoil, 1.0);
+            typeof(Graphics2D).GetMethod("CreateGraphics2DView", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(new Graphics2D(), new object[] { start });
+            return (IView)start.returnedData;
+        }
+
+        /// <summary>Clicks a sub-tool of 009's category: its handler starts the tool in the view.</summary>
+        private static void ClickTool(string handler, IView view)
+        {
+            typeof(Graphics2D).GetMethod(handler, BindingFlags.Static | BindingFlags.NonPublic).Invoke(null, new object[] { view, System.Guid.Empty });
+        }
+
+        /// <summary>The view drawn as the window paints it, showing x -1..9 and y -3..5 on 800 x 600 pixels (75 a unit,
+        /// the origin at 100, 375).</summary>
+        private static System.Drawing.Bitmap Drawn(IView view)
+        {
+            System.Drawing.Bitmap bitmap = new System.Drawing.Bitmap(800, 600);
+            ((ViewMap2D)view.ViewMap).InitViewMap(new ViewMap2D.CoordTrans(new System.Drawing.Rectangle(0, 0, 800, 600), new Vector3(-1, -3, 0), new Vector3(9, 5, 0)));
+            System.Drawing.Graphics g = System.Drawing.Graphics.FromImage(bitmap);
+            g.Clear(System.Drawing.Color.White);
+            ((ViewMap2D)view.ViewMap).DrawAll(g, new System.Drawing.Rectangle(0, 0, 800, 600));
+            return bitmap;
+        }
+
+        /// <summary>The picture tool: a PNG's path typed into its file dialog's name box and OK, then two points; the picture
+        /// object holds the file's picture and the view draws it in the rectangle.</summary>
+        [Fact]
+        public void APictureInsertedByThePictureToolHoldsTheFilesPictureAndIsDrawn()
+        {
+            IView view = GraphicsView();
+            string png = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "g2d-picture-" + System.Guid.NewGuid().ToString("N") + ".png");
+            using (System.Drawing.Bitmap picture = new System.Drawing.Bitmap(40, 20))
+            {
+                using (System.Drawing.Graphics g = System.Drawing.Graphics.FromImage(picture))
+                    g.Clear(System.Drawing.Color.Red);
+                picture.Save(png, System.Drawing.Imaging.ImageFormat.Png);
+            }
+            System.Windows.Forms.Timer user = new System.Windows.Forms.Timer { Interval = 50 };
+            user.Tick += delegate
+            {
+                Brivelin.CyGUI.CyOpenFileDialog dialog = System.Windows.Forms.Application.OpenForms.OfType<Brivelin.CyGUI.CyOpenFileDialog>().FirstOrDefault();
+                if (dialog == null)
+                    return;
+                user.Stop();
+                ((System.Windows.Forms.Control)typeof(Brivelin.CyGUI.CyFileDialog).GetField("fileNameCombo", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(dialog)).Text = png;
+                ((System.Windows.Forms.IButtonControl)dialog.AcceptButton).PerformClick();
+            };
+            user.Start();
+            ClickTool("AddImageClickRect", view);
+            user.Dispose();
+            Give(view.Document, new Vector3(0, 0, 0), new Vector3(4, 2, 0));
+            System.IO.File.Delete(png);
+
+            BaseImage image = Assert.Single(view.ActiveFoil.BaseObjectList.Cast<object>().OfType<BaseImage>());
+            System.Drawing.Bitmap held = Assert.IsAssignableFrom<System.Drawing.Bitmap>(image.Props2D.FillProps.Image);
+            Assert.Equal(new System.Drawing.Size(40, 20), held.Size);
+            Assert.Equal(System.Drawing.Color.Red.ToArgb(), held.GetPixel(20, 10).ToArgb());
+            Assert.Equal(System.Drawing.Color.Red.ToArgb(), Drawn(view).GetPixel(300, 250).ToArgb());
+        }
+
+        /// <summary>Dark pixels of the drawn view within a box.</summary>
+        private static int Inked(System.Drawing.Bitmap bitmap, int left, int top, int right, int bottom)
+        {
+            int count = 0;
+            for (int x = left; x <= right; x++)
+                for (int y = top; y <= bottom; y++)
+                    if (bitmap.GetPixel(x, y).GetBrightness() < 0.5f)
+                        count++;
+            return count;
+        }
+
+        /// <summary>The insulation rectangle (a side, then the width) draws the insulation over the whole width, not just
+        /// the side's line.</summary>
+        [Fact]
+        public void TheInsulationRectangleDrawsItsInsulationAcrossItsWidth()
+        {
+            IView view = GraphicsView();
+            ClickTool("AddInsulationRectClick", view);
+            Give(view.Document, new Vector3(0, 0, 0), new Vector3(8, 0, 0), new Vector3(4, 1, 0));
+
+            System.Drawing.Bitmap drawn = Drawn(view);
+            Assert.True(Inked(drawn, 110, 305, 690, 340) > 20);
+        }
+
+        /// <summary>The insulation trapezoid (two lines of two points each) draws the insulation between its lines.</summary>
+        [Fact]
+        public void TheInsulationTrapezoidDrawsItsInsulationBetweenItsLines()
+        {
+            IView view = GraphicsView();
+            ClickTool("AddInsulationTrapezClick", view);
+            Give(view.Document, new Vector3(0, 0, 0), new Vector3(8, 0, 0), new Vector3(0, 1, 0), new Vector3(8, 2, 0));
+
+            Assert.Single(view.ActiveFoil.BaseObjectList.Cast<object>().OfType<BaseInsulationlineTrapez>());
+            System.Drawing.Bitmap drawn = Drawn(view);
+            Assert.True(Inked(drawn, 110, 305, 200, 340) > 10);
+            Assert.True(Inked(drawn, 600, 230, 690, 280) > 10);
         }
 
         /// <summary>The 2D graphics project start makes a view that draws into its own view foil; a line drawn there is

@@ -726,6 +726,8 @@ namespace Brivelin.CyGUI.Drawing
 					return null;					
 				}
 				case Drawing.LineStyle.Solid:
+				// a deviation (insulation) line is drawn along its template's points with a plain pen
+				case Drawing.LineStyle.CustomTemplateExcursion:
 				{
 					Pen pen = new Pen( lineColor, unitWidth );
 					SetPenStyle( pen );					

@@ -742,8 +742,15 @@ namespace Brivelin.PrilaZo.IO
 		{
 			// Returns -1 instead of throwing when either part is null, and nothing is added.
 			if(basePath == null || subPath == null) return -1;
-			PathListItem item = new PathListItem(Path.Combine(basePath, subPath), pathFlags);
-			return Add(item);
+			// The second part may be a list ("Image;Materials\Texture"): one entry a path, the
+			// index returned is the first one's.
+			int index = -1;
+			foreach(String part in subPath.Split(';'))
+			{
+				int added = Add(new PathListItem(Path.Combine(basePath, part), pathFlags));
+				if(index < 0) index = added;
+			}
+			return index;
 		}        
 
 		private void AddRange(PathListItem[] range, int count)
