@@ -36,6 +36,10 @@ namespace Brivelin.CyApp.Tests
             Boxes = new BoxCloser();
             Place(ShippedList, GlobalConfig.AppPlugInPath, "PlugInLoadList");
             Place(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "CyUtilResources.dat"), Path.Combine(System.Windows.Forms.Application.StartupPath, "Data"), "CyUtilResources.dat");
+            // The program's config keeps the user configuration below the program's folder (User/).
+            string user = Path.Combine(System.Windows.Forms.Application.StartupPath, "User");
+            if (!Directory.Exists(user))
+                made.Add(user);
             GlobalConfig.PreReadExeConfigFile();
             VersionResources.Initialize();
             IOManager.Initialize();
