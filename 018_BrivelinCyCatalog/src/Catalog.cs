@@ -501,6 +501,7 @@ namespace Brivelin.CyCatalog
 			// Clears the flag first, so the single refresh here covers every property set between
 			// BeginInit and EndInit.
 			suppressUpdate = false;
+			applyActiveCategoryVisibility();
 			onCatalogInvalidate();
 		}
 		#endregion
@@ -832,7 +833,7 @@ namespace Brivelin.CyCatalog
 			//
 			if ((suppressedDialogFlags & SuppressedDialogFlags.Textures) == SuppressedDialogFlags.Textures)
 			{
-				if (IOManager.GetTypeOfFile(inArguments.Item.FileName) == CyFileType.Image)
+				if (IOManager.GetTypeOfFile(inArguments.Item.FileName) == CyFileType.Texture)
 				{
 					return;
 				}
@@ -1883,6 +1884,14 @@ namespace Brivelin.CyCatalog
 			//
 			// Preparations!!!
 			//
+			applyActiveCategoryVisibility();
+		}
+
+		/// <summary>
+		/// Shows the controls of the active category and hides the others.
+		/// </summary>
+		private void applyActiveCategoryVisibility()
+		{
 			((Control)listView).Visible = ( activeCategory == ActiveCategory.Catalog );
 
 
@@ -1925,7 +1934,7 @@ namespace Brivelin.CyCatalog
 				}
 			}
 			else
-			if (auxFileType == CyFileType.Image)
+			if (auxFileType == CyFileType.Texture)
 			{
 				InfoTexture etd = new InfoTexture(inFilePath, inFileName, listView.GetCurrentImageData(listView, inFilePath));
 				// Image changes made in the dialog are passed on to the list through
@@ -2436,7 +2445,7 @@ namespace Brivelin.CyCatalog
 				case CatalogCategoryType.Textures:
 				case CatalogCategoryType.Symbols2D:
 				case CatalogCategoryType.Backgrounds:
-					return IOManager.IORegistry[CyFileType.Image].LoadableFileTypes;
+					return IOManager.IORegistry[CyFileType.Texture].LoadableFileTypes;
 				case CatalogCategoryType.Materials:
 					return IOManager.IORegistry[CyFileType.Material].LoadableFileTypes;
 				case CatalogCategoryType.Scripts:
