@@ -26,6 +26,12 @@ namespace Brivelin.CyCore
       public DocumentDataPage()
       {
          InitializeComponent();
+         // A typed text is taken when its box is left or OK is pressed, as the view page's name is.
+         this.tbName.TextChanged += new System.EventHandler(this.OnDialogPageChanging);
+         this.tbName.Leave += new System.EventHandler(this.OnDialogPageMayChanged);
+         this.tbDocOwner.TextChanged += new System.EventHandler(this.OnDialogPageChanging);
+         this.tbDocOwner.Leave += new System.EventHandler(this.OnDialogPageMayChanged);
+         this.dtLastEdit.ValueChanged += new System.EventHandler(this.OnDialogPageChanged);
       }
 
       protected override void Dispose(bool disposing)

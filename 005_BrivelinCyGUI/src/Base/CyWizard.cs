@@ -511,8 +511,9 @@ namespace Brivelin.CyGUI.Base
 			FormClosingEventArgs fcea = e as FormClosingEventArgs;
 			// Mono closes a modal dialog as soon as a button sets its DialogResult (as a user's
 			// close), before the button's Click handler: Next before the last page stays open (its
-			// Click turns the page); else the dialog's own result is taken, as the Click would.
-			if (!this.userClosing && this.Modal && this.DialogResult != DialogResult.None && finDlgEvtArgs != null)
+			// Click turns the page); else the dialog's own result is taken, as the Click would
+			// (also after a refused finish, whose Click left userClosing set).
+			if (this.Modal && this.DialogResult != DialogResult.None && finDlgEvtArgs != null)
 			{
 				if (this.DialogResult == DialogResult.OK && !this.OnLastPage)
 				{
@@ -541,7 +542,9 @@ namespace Brivelin.CyGUI.Base
 			{
 				if (this.finDlgEvtArgs.Cancel)
 				{
+					// Refused: the next Finish or Cancel is taken as the first one was.
 					e.Cancel = true;
+					this.userClosing = false;
 				}
 			}
 		}

@@ -103,6 +103,9 @@ namespace Brivelin.CyCore.Settings
         public PathSettingsPage()
         {
             InitializeComponent();
+            m_materialControl.PathListChanged += new System.EventHandler(OnDialogPageChanged);
+            m_objectControl.PathListChanged += new System.EventHandler(OnDialogPageChanged);
+            m_textureControl.PathListChanged += new System.EventHandler(OnDialogPageChanged);
         }
         #endregion
 

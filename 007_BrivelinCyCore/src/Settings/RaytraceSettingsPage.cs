@@ -21,6 +21,13 @@ namespace Brivelin.CyCore.Settings
 		public RaytraceSettingsPage()
 		{
 			InitializeComponent();
+			// Each control reports its change to the page, as the grid page's do, so that OK keeps it.
+			antialiasComboBox.SelectedIndexChanged += new EventHandler(OnDialogPageChanged);
+			priorityComboBox.SelectedIndexChanged += new EventHandler(OnDialogPageChanged);
+			foreach (CheckBox box in new CheckBox[] { ambientOcclusionCheckBox, environmentLightingCheckBox, environmentShadowsCheckBox, panoramaCheckBox, smoothShadowsCheckEditor, overrideShadowsCheckEditor })
+				box.CheckedChanged += new EventHandler(OnDialogPageChanged);
+			foreach (NumericEditor editor in new NumericEditor[] { occlusionIntensityEditor, occlusionSamplesEditor, environmentIntensityEditor, environmentSamplesEditor, shadowSamplesEditor })
+				editor.ValueChanged += new EventHandler(OnDialogPageChanged);
 		}
 
 		protected override void Dispose(bool disposing)

@@ -83,6 +83,7 @@ namespace Brivelin.CyCore.Settings
             this.fractionalComboBox.FormattingEnabled = true;
             resources.ApplyResources(this.fractionalComboBox, "fractionalComboBox");
             this.fractionalComboBox.Name = "fractionalComboBox";
+            this.fractionalComboBox.SelectedIndexChanged += new System.EventHandler(this.OnDialogPageChanged);
             // 
             // previewPanel
             // 
@@ -113,12 +114,14 @@ namespace Brivelin.CyCore.Settings
             resources.ApplyResources(this.useMetricCheckbox, "useMetricCheckbox");
             this.useMetricCheckbox.Name = "useMetricCheckbox";
             this.useMetricCheckbox.UseVisualStyleBackColor = true;
+            this.useMetricCheckbox.CheckedChanged += new System.EventHandler(this.OnDialogPageChanged);
             // 
             // useDecimalMarksCheckbox
             // 
             resources.ApplyResources(this.useDecimalMarksCheckbox, "useDecimalMarksCheckbox");
             this.useDecimalMarksCheckbox.Name = "useDecimalMarksCheckbox";
             this.useDecimalMarksCheckbox.UseVisualStyleBackColor = true;
+            this.useDecimalMarksCheckbox.CheckedChanged += new System.EventHandler(this.OnDialogPageChanged);
             // 
             // UnitSettingsPage
             // 

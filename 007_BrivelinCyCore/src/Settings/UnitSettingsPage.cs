@@ -215,6 +215,7 @@ namespace Brivelin.CyCore.Settings
                     selected = index;
             }
             comboBox.SelectedIndex = selected;
+            comboBox.SelectedIndexChanged += new EventHandler(OnDialogPageChanged);
             CLVSubItem descriptionItem = new CLVSubItem();
             descriptionItem.Control = comboBox;
             item.SubItems.Add(descriptionItem);

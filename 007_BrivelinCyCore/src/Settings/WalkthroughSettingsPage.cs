@@ -50,6 +50,9 @@ namespace Brivelin.CyCore.Settings
         public WalkthroughSettingsPage()
         {
             InitializeComponent();
+            // Each editor reports its change to the page, as the grid page's do, so that OK keeps it.
+            foreach (CyGUI.Controls.NumericEditor editor in new CyGUI.Controls.NumericEditor[] { elevationPerPixelEditor, eyeHeightEditor, movementSpeedEditor, rotationSensitivityEditor, rotationSpeedEditor, shiftSpeedupFactorEditor })
+                editor.ValueChanged += new EventHandler(OnDialogPageChanged);
         }
 
         /// <summary>

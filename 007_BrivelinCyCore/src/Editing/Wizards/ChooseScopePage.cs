@@ -93,15 +93,15 @@ namespace Brivelin.CyCore.Editing.Wizards
                 if(dlgData != null)
                 {
                     // An empty result marks the data as not validated, so the wizard does not
-                    // accept the page.
-                    if(!dlgData.CollectResultingObjects())
+                    // accept the page; a later finish with objects validates it again.
+                    dlgData.Validated = dlgData.CollectResultingObjects();
+                    if(!dlgData.Validated)
                     {
                         MessageBox.Show(
                             ResourceHelper.GetString("String.CyCore.Editing.Assign.MsgNoObjects"),
                             ParentForm.Text,
                             MessageBoxButtons.OK,
                             MessageBoxIcon.Warning);
-                        dlgData.Validated = false;
                     }
                 }
             }
