@@ -102,6 +102,44 @@ namespace Brivelin.CyApp.Tests
             Pump();
         }
 
+        /// <summary>
+        /// While the returned object lives, the first modal form of type T the program shows is
+        /// handed to the act (the boxes it shows meanwhile are closed as before); the act is to close it.
+        /// </summary>
+        public IDisposable Drive<T>(Action<T> act) where T : Form
+        {
+            Boxes.Spare = f => f is T;
+            Timer timer = new Timer { Interval = 50 };
+            timer.Tick += delegate
+            {
+                foreach (Form form in System.Windows.Forms.Application.OpenForms)
+                    if (form is T && form.Visible)
+                    {
+                        timer.Stop();
+                        act((T)form);
+                        // a form the act left open is hidden, which ends its ShowDialog
+                        form.Hide();
+                        return;
+                    }
+            };
+            timer.Start();
+            return new Driven(timer, Boxes);
+        }
+
+        private class Driven : IDisposable
+        {
+            private readonly Timer timer;
+            private readonly BoxCloser boxes;
+            public Driven(Timer timer, BoxCloser boxes) { this.timer = timer; this.boxes = boxes; }
+            public void Dispose() { timer.Dispose(); boxes.Spare = null; }
+        }
+
+        /// <summary>The control of the name on the form (its pages included).</summary>
+        public static T Find<T>(Control form, string name) where T : Control
+        {
+            return (T)form.Controls.Find(name, true)[0];
+        }
+
         public void Dispose()
         {
             Main.Close();

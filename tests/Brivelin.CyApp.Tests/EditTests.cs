@@ -141,6 +141,33 @@ namespace Brivelin.CyApp.Tests
         }
 
         [Fact]
+        public void TheSelectWizardFinishedAgainAfterAnEmptyScopeSelectsTheObjects()
+        {
+            IView view;
+            Document doc = NewDocument(out view);
+            BaseLine line = Line(doc, view, 0);
+            app.Click(Brivelin.CyCore.ResourceHelper.GetString("StringModification"));
+            app.Boxes.Texts.Clear();
+
+            using (app.Drive<Brivelin.CyGUI.Base.CyWizard>(wizard =>
+            {
+                AppFixture.Find<System.Windows.Forms.Button>(wizard, "btnNext").PerformClick();
+                // chosen foils, none chosen: the page refuses with its message
+                AppFixture.Find<Infragistics.Win.UltraWinEditors.UltraOptionSet>(wizard, "usopScope").Value = 2;
+                AppFixture.Find<FoilSelectionListBox>(wizard, "fsLbxFoils").SelectNone();
+                AppFixture.Find<System.Windows.Forms.Button>(wizard, "btnNext").PerformClick();
+                // the active foil, which holds the line
+                AppFixture.Find<Infragistics.Win.UltraWinEditors.UltraOptionSet>(wizard, "usopScope").Value = 0;
+                AppFixture.Find<System.Windows.Forms.Button>(wizard, "btnNext").PerformClick();
+            }))
+                app.Click(Brivelin.CyCore.ResourceHelper.GetGuid("IDM_SELECT_WIZARD").ToString());
+            // the refusal's message box, captioned with the wizard's title
+            Assert.Contains(Brivelin.CyCore.ResourceHelper.GetString("String.CyCore.Editing.Wizards.SelectWizard.SelectObject"), app.Boxes.Texts);
+            Assert.True(line.IsSelected);
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
+        }
+
+        [Fact]
         public void MirrorIsNoMoveForAHandlerThatTakesMoves()
         {
             IView view;

@@ -12,6 +12,8 @@ namespace Brivelin.CyCore.Tests
         public readonly List<string> Texts = new List<string>();
         /// <summary>The button pressed (No: a question whether to save is answered no).</summary>
         public DialogResult Answer = DialogResult.No;
+        /// <summary>A form the test drives itself is left open.</summary>
+        public System.Predicate<Form> Spare;
         private readonly Timer timer = new Timer();
 
         public BoxCloser()
@@ -21,7 +23,7 @@ namespace Brivelin.CyCore.Tests
             {
                 foreach (Form form in new List<Form>(System.Windows.Forms.Application.OpenForms.Cast()))
                 {
-                    if (form.Modal)
+                    if (form.Modal && (Spare == null || !Spare(form)))
                     {
                         foreach (Control c in form.Controls)
                             Texts.Add(c.Text);
