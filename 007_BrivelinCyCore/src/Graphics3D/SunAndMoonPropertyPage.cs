@@ -296,6 +296,23 @@ namespace Brivelin.CyCore.Graphics3D
         public SunAndMoonPropertyPage()
         {
             InitializeComponent();
+            // Each control reports its change to the page, as the grid page's do, so that OK keeps it.
+            this.useSunMoonOptionSet.ValueChanged += new EventHandler(this.OnDialogPageChanged);
+            this.utzeTimeZones.SelectionChanged += new EventHandler(this.OnDialogPageChanged);
+            this.datePicker.ValueChanged += new EventHandler(this.OnDialogPageChanged);
+            foreach (TextBox box in new TextBox[] { this.countryTextBox, this.cityTextBox })
+            {
+                box.TextChanged += new EventHandler(this.OnDialogPageChanging);
+                box.Leave += new EventHandler(this.OnDialogPageMayChanged);
+            }
+            foreach (CheckBox box in new CheckBox[] { this.sunAutoOffCheckBox, this.moonAutoOffCheckBox, this.moonShadowCheckBox })
+                box.CheckedChanged += new EventHandler(this.OnDialogPageChanged);
+            foreach (ColorSelector selector in new ColorSelector[] { this.ambientColorSelector, this.sunColorSelector, this.moonColorSelector })
+                selector.ColorChanged += new EventHandler(this.OnDialogPageChanged);
+            foreach (NumericEditor editor in new NumericEditor[] { this.latitudeDegreesEdit, this.latitudeMinutesEdit, this.latitudeSecondsEdit,
+                this.longitudeDegreesEdit, this.longitudeMinutesEdit, this.longitudeSecondsEdit, this.ambientIntensityEdit, this.sunIntensityEdit,
+                this.moonIntensityEdit, this.cycleHoursEdit, this.cycleMinutesEdit, this.cycleSecondsEdit })
+                editor.ValueChanged += new EventHandler(this.OnDialogPageChanged);
         }
 
         /// <summary>

@@ -228,6 +228,7 @@ namespace Brivelin.CyCore.Settings
 			this.vc_OptionSet.ItemSpacingVertical = 2;
 			resources.ApplyResources(this.vc_OptionSet, "vc_OptionSet");
 			this.vc_OptionSet.Name = "vc_OptionSet";
+			this.vc_OptionSet.ValueChanged += new System.EventHandler(this.OnDialogPageChanged);
 			// 
 			// Label
 			// 
@@ -281,6 +282,7 @@ namespace Brivelin.CyCore.Settings
 			this.vc_ColorSelector.Color = System.Drawing.Color.White;
 			resources.ApplyResources(this.vc_ColorSelector, "vc_ColorSelector");
 			this.vc_ColorSelector.Name = "vc_ColorSelector";
+			this.vc_ColorSelector.ColorChanged += new System.EventHandler(this.OnDialogPageChanged);
 			// 
 			// label2
 			// 
@@ -292,6 +294,7 @@ namespace Brivelin.CyCore.Settings
 			this.vc_NumericEditor.BackColor = System.Drawing.Color.Transparent;
 			resources.ApplyResources(this.vc_NumericEditor, "vc_NumericEditor");
 			this.vc_NumericEditor.Name = "vc_NumericEditor";
+			this.vc_NumericEditor.ValueChanged += new System.EventHandler(this.OnDialogPageChanged);
 			this.vc_NumericEditor.Value = 1D;
 			// 
 			// SelectionSettingsPage

@@ -190,6 +190,7 @@ namespace Brivelin.CyCore.Settings
             this.colorHighlight.ImeMode = (ImeMode)manager.GetObject("colorHighlight.ImeMode");
             this.colorHighlight.Location = (Point)manager.GetObject("colorHighlight.Location");
             this.colorHighlight.Name = "colorHighlight";
+            this.colorHighlight.ColorChanged += new System.EventHandler(this.OnDialogPageChanged);
             this.colorHighlight.RightToLeft = (RightToLeft)manager.GetObject("colorHighlight.RightToLeft");
             this.colorHighlight.Size = (Size)manager.GetObject("colorHighlight.Size");
             this.colorHighlight.TabIndex = (int)manager.GetObject("colorHighlight.TabIndex");
@@ -209,6 +210,7 @@ namespace Brivelin.CyCore.Settings
             this.colorSnapPoint.ImeMode = (ImeMode)manager.GetObject("colorSnapPoint.ImeMode");
             this.colorSnapPoint.Location = (Point)manager.GetObject("colorSnapPoint.Location");
             this.colorSnapPoint.Name = "colorSnapPoint";
+            this.colorSnapPoint.ColorChanged += new System.EventHandler(this.OnDialogPageChanged);
             this.colorSnapPoint.RightToLeft = (RightToLeft)manager.GetObject("colorSnapPoint.RightToLeft");
             this.colorSnapPoint.Size = (Size)manager.GetObject("colorSnapPoint.Size");
             this.colorSnapPoint.TabIndex = (int)manager.GetObject("colorSnapPoint.TabIndex");
@@ -228,6 +230,7 @@ namespace Brivelin.CyCore.Settings
             this.numericTransparency.ImeMode = (ImeMode)manager.GetObject("numericTransparency.ImeMode");
             this.numericTransparency.Location = (Point)manager.GetObject("numericTransparency.Location");
             this.numericTransparency.Name = "numericTransparency";
+            this.numericTransparency.ValueChanged += new System.EventHandler(this.OnDialogPageChanged);
             this.numericTransparency.RightToLeft = (RightToLeft)manager.GetObject("numericTransparency.RightToLeft");
             this.numericTransparency.Size = (Size)manager.GetObject("numericTransparency.Size");
             this.numericTransparency.TabIndex = (int)manager.GetObject("numericTransparency.TabIndex");
@@ -249,6 +252,7 @@ namespace Brivelin.CyCore.Settings
             this.numericRadius.ImeMode = (ImeMode)manager.GetObject("numericRadius.ImeMode");
             this.numericRadius.Location = (Point)manager.GetObject("numericRadius.Location");
             this.numericRadius.Name = "numericRadius";
+            this.numericRadius.ValueChanged += new System.EventHandler(this.OnDialogPageChanged);
             this.numericRadius.RightToLeft = (RightToLeft)manager.GetObject("numericRadius.RightToLeft");
             this.numericRadius.Size = (Size)manager.GetObject("numericRadius.Size");
             this.numericRadius.TabIndex = (int)manager.GetObject("numericRadius.TabIndex");
@@ -345,6 +349,7 @@ namespace Brivelin.CyCore.Settings
             this.checkSnapPointsVisible.ImeMode = (ImeMode)manager.GetObject("checkSnapPointsVisible.ImeMode");
             this.checkSnapPointsVisible.Location = (Point)manager.GetObject("checkSnapPointsVisible.Location");
             this.checkSnapPointsVisible.Name = "checkSnapPointsVisible";
+            this.checkSnapPointsVisible.CheckedChanged += new System.EventHandler(this.OnDialogPageChanged);
             this.checkSnapPointsVisible.RightToLeft = (RightToLeft)manager.GetObject("checkSnapPointsVisible.RightToLeft");
             this.checkSnapPointsVisible.Size = (Size)manager.GetObject("checkSnapPointsVisible.Size");
             this.checkSnapPointsVisible.TabIndex = (int)manager.GetObject("checkSnapPointsVisible.TabIndex");
@@ -379,6 +384,7 @@ namespace Brivelin.CyCore.Settings
             this.checkShowMeasurements.ImeMode = (ImeMode)manager.GetObject("checkShowMeasurements.ImeMode");
             this.checkShowMeasurements.Location = (Point)manager.GetObject("checkShowMeasurements.Location");
             this.checkShowMeasurements.Name = "checkShowMeasurements";
+            this.checkShowMeasurements.CheckedChanged += new System.EventHandler(this.OnDialogPageChanged);
             this.checkShowMeasurements.RightToLeft = (RightToLeft)manager.GetObject("checkShowMeasurements.RightToLeft");
             this.checkShowMeasurements.Size = (Size)manager.GetObject("checkShowMeasurements.Size");
             this.checkShowMeasurements.TabIndex = (int)manager.GetObject("checkShowMeasurements.TabIndex");

@@ -136,6 +136,7 @@ namespace Brivelin.CyCore.Settings
             
             this.snapHelperCheckbox.Name = 
                 "snapHelperCheckbox";
+            this.snapHelperCheckbox.CheckedChanged += new System.EventHandler(this.OnDialogPageChanged);
 
             // snapPointsCheckbox
             this.snapPointsCheckbox.Checked = true;
@@ -147,6 +148,7 @@ namespace Brivelin.CyCore.Settings
             
             this.snapPointsCheckbox.Name = 
                 "snapPointsCheckbox";
+            this.snapPointsCheckbox.CheckedChanged += new System.EventHandler(this.OnDialogPageChanged);
 
             // snapLinesCheckbox
             this.snapLinesCheckbox.Checked = true;
@@ -160,6 +162,7 @@ namespace Brivelin.CyCore.Settings
             
             this.snapLinesCheckbox.Name = 
                 "snapLinesCheckbox";
+            this.snapLinesCheckbox.CheckedChanged += new System.EventHandler(this.OnDialogPageChanged);
 
             // selectAllButton
             resources.ApplyResources(
@@ -204,6 +207,7 @@ namespace Brivelin.CyCore.Settings
             
             this.enabledCheckBox.Name = 
                 "enabledCheckBox";
+            this.enabledCheckBox.CheckedChanged += new System.EventHandler(this.OnDialogPageChanged);
 
             // snapRadiusLabel
             resources.ApplyResources(
@@ -223,6 +227,7 @@ namespace Brivelin.CyCore.Settings
             
             this.snapRadiusEditor.Name = 
                 "snapRadiusEditor";
+            this.snapRadiusEditor.ValueChanged += new System.EventHandler(this.OnDialogPageChanged);
              
             this.snapRadiusEditor.Value = 1;
 

@@ -696,6 +696,7 @@ public class ViewSettingsPage : CyUserDialogPage
 			imageComboBoxItem5
 		});
 		displayModeComboBox.Name = "displayModeComboBox";
+		displayModeComboBox.SelectedIndexChanged += new System.EventHandler(OnDialogPageChanged);
 		displayModeComboBox.SelectedMode = Brivelin.MeltaBex.Public.DisplayMode.GouraudTextured;
 		resources.ApplyResources(displayModeLabel, "displayModeLabel");
 		displayModeLabel.Name = "displayModeLabel";
@@ -719,18 +720,23 @@ public class ViewSettingsPage : CyUserDialogPage
 		bottomRightColorColorSelector.Color = System.Drawing.Color.White;
 		resources.ApplyResources(bottomRightColorColorSelector, "bottomRightColorColorSelector");
 		bottomRightColorColorSelector.Name = "bottomRightColorColorSelector";
+		bottomRightColorColorSelector.ColorChanged += new System.EventHandler(OnDialogPageChanged);
 		bottomLeftColorColorSelector.Color = System.Drawing.Color.White;
 		resources.ApplyResources(bottomLeftColorColorSelector, "bottomLeftColorColorSelector");
 		bottomLeftColorColorSelector.Name = "bottomLeftColorColorSelector";
+		bottomLeftColorColorSelector.ColorChanged += new System.EventHandler(OnDialogPageChanged);
 		topRightColorColorSelector.Color = System.Drawing.Color.White;
 		resources.ApplyResources(topRightColorColorSelector, "topRightColorColorSelector");
 		topRightColorColorSelector.Name = "topRightColorColorSelector";
+		topRightColorColorSelector.ColorChanged += new System.EventHandler(OnDialogPageChanged);
 		topLeftColorColorSelector.Color = System.Drawing.Color.White;
 		resources.ApplyResources(topLeftColorColorSelector, "topLeftColorColorSelector");
 		topLeftColorColorSelector.Name = "topLeftColorColorSelector";
+		topLeftColorColorSelector.ColorChanged += new System.EventHandler(OnDialogPageChanged);
 		backgroundColorColorSelector.Color = System.Drawing.Color.White;
 		resources.ApplyResources(backgroundColorColorSelector, "backgroundColorColorSelector");
 		backgroundColorColorSelector.Name = "backgroundColorColorSelector";
+		backgroundColorColorSelector.ColorChanged += new System.EventHandler(OnDialogPageChanged);
 		resources.ApplyResources(bottomRightLabelLabel, "bottomRightLabelLabel");
 		bottomRightLabelLabel.Name = "bottomRightLabelLabel";
 		resources.ApplyResources(bottomLeftLabelLabel, "bottomLeftLabelLabel");
@@ -772,6 +778,7 @@ public class ViewSettingsPage : CyUserDialogPage
 		backgroundStyleOptionSet.ItemSpacingVertical = 2;
 		resources.ApplyResources(backgroundStyleOptionSet, "backgroundStyleOptionSet");
 		backgroundStyleOptionSet.Name = "backgroundStyleOptionSet";
+		backgroundStyleOptionSet.ValueChanged += new System.EventHandler(OnDialogPageChanged);
 		base.Controls.Add(backgroundGroupBox);
 		base.Controls.Add(displayModeLabel);
 		base.Controls.Add(displayModeComboBox);
