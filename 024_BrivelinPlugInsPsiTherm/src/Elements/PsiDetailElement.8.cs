@@ -63,14 +63,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 {
                     for (int i = 0; i < contour.Points.Count; i++)
                     {
-                        Vector2 a = contour.Points[i];
-                        Vector2 b = contour.Points[(i + 1) % contour.Points.Count];
-                        double dx = b.x - a.x, dy = b.y - a.y, len2 = dx * dx + dy * dy;
-                        double t = len2 > 0.0 ? Math.Max(0.0, Math.Min(1.0, ((point.x - a.x) * dx + (point.y - a.y) * dy) / len2)) : 0.0;
-                        Vector2 foot = new Vector2(a.x + t * dx, a.y + t * dy);
-                        if (point.GetDistanceTo(foot) <= best)
+                        Vector2 foot = Tools.LocationHelper.NearestPointOnSegment(contour.Points[i], contour.Points[(i + 1) % contour.Points.Count], point);
+                        double dist = point.GetDistanceTo(foot);
+                        if (dist <= best)
                         {
-                            best = point.GetDistanceTo(foot);
+                            best = dist;
                             nearest = foot;
                         }
                     }

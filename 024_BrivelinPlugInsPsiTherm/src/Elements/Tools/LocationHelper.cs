@@ -58,10 +58,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                         corner = a;
                         cornerDist = dist;
                     }
-                    Vector2 ab = b - a;
-                    double len2 = ab.LengthSquared;
-                    double t = len2 > 0.0 ? Math.Max(0.0, Math.Min(1.0, ((p.x - a.x) * ab.x + (p.y - a.y) * ab.y) / len2)) : 0.0;
-                    Vector2 foot = new Vector2(a.x + t * ab.x, a.y + t * ab.y);
+                    Vector2 foot = NearestPointOnSegment(a, b, p);
                     dist = (foot - p).Length;
                     if (dist <= edgeDist)
                     {
@@ -75,6 +72,14 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                 return new Vector2(corner.x, corner.y);
             }
             return onEdge;
+        }
+
+        /// <summary>The point of the segment a-b nearest to p (the foot of the perpendicular, kept between the ends).</summary>
+        internal static Vector2 NearestPointOnSegment(Vector2 a, Vector2 b, Vector2 p)
+        {
+            double dx = b.x - a.x, dy = b.y - a.y, len2 = dx * dx + dy * dy;
+            double t = len2 > 0.0 ? Math.Max(0.0, Math.Min(1.0, ((p.x - a.x) * dx + (p.y - a.y) * dy) / len2)) : 0.0;
+            return new Vector2(a.x + t * dx, a.y + t * dy);
         }
     }
 }
