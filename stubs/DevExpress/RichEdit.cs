@@ -1,5 +1,5 @@
 // Stand-in for DevExpress.XtraRichEdit and DevExpress.XtraEditors: the rich text editor is a Windows Forms rich text
-// box that loads and saves .docx (the paragraphs' text), rich and plain text and exports its text as a PDF; the bar
+// box that loads and saves .docx (the paragraphs' text) and exports its text as a PDF; the bar
 // controller runs the editing commands a rich text box has for the items bound to it.
 using System;
 using System.Collections.Generic;
@@ -70,20 +70,18 @@ namespace DevExpress.XtraRichEdit
 
         private static readonly XNamespace W = "http://schemas.openxmlformats.org/wordprocessingml/2006/main";
 
-        /// <summary>Loads a document: a .docx (OpenXml) as the text of its paragraphs, one a line; rich or plain text as such.</summary>
+        /// <summary>Loads a .docx (OpenXml) as the text of its paragraphs, one a line.</summary>
         public bool LoadDocument(string fileName, DocumentFormat format)
         {
-            if (format != DocumentFormat.OpenXml) { LoadFile(fileName, format == DocumentFormat.Rtf ? RichTextBoxStreamType.RichText : RichTextBoxStreamType.PlainText); return true; }
             using (var zip = ZipFile.OpenRead(fileName))
             using (var s = zip.GetEntry("word/document.xml").Open())
                 Lines = XDocument.Load(s).Descendants(W + "p").Select(p => string.Concat(p.Descendants(W + "t").Select(t => t.Value))).ToArray();
             return true;
         }
 
-        /// <summary>Saves the document: OpenXml as a .docx of one paragraph a line (its text only), else rich or plain text.</summary>
+        /// <summary>Saves the document as a .docx (OpenXml) of one paragraph a line (its text only).</summary>
         public void SaveDocument(string fileName, DocumentFormat format)
         {
-            if (format != DocumentFormat.OpenXml) { SaveFile(fileName, format == DocumentFormat.Rtf ? RichTextBoxStreamType.RichText : RichTextBoxStreamType.PlainText); return; }
             const string package = "http://schemas.openxmlformats.org/package/2006/";
             var parts = new Dictionary<string, XElement>
             {
@@ -120,7 +118,7 @@ namespace DevExpress.XtraRichEdit
         }
     }
 
-    public enum DocumentFormat { Undefined, PlainText, Rtf, Html, OpenXml, Mht, WordML, OpenDocument, ePub, Doc }
+    public enum DocumentFormat { OpenXml }
 }
 
 namespace DevExpress.XtraRichEdit.UI
