@@ -251,9 +251,9 @@ Public Class Form_Katalog_Detail
                             Dim bmp_Psi_Wert As Bitmap = DirectCast(UltraPictureBox3.Image, Bitmap)
                             Dim bmp_Konstruktion As Bitmap = DirectCast(UltraPictureBox1.Image, Bitmap)
                             Dim bmp_Temperaturverlauf As Bitmap = DirectCast(UltraPictureBox2.Image, Bitmap)
-                            bmp_Psi_Wert.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureBoundary.Png", Imaging.ImageFormat.Png)
-                            bmp_Konstruktion.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureGradient.Png", Imaging.ImageFormat.Png)
-                            bmp_Temperaturverlauf.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureHatched.Png", Imaging.ImageFormat.Png)
+                            bmp_Psi_Wert.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureBoundary.Png"), Imaging.ImageFormat.Png)
+                            bmp_Konstruktion.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureGradient.Png"), Imaging.ImageFormat.Png)
+                            bmp_Temperaturverlauf.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureHatched.Png"), Imaging.ImageFormat.Png)
                             .SystemPictures.PictureBoundary = .GUID & ".PictureBoundary.Png"
                             .SystemPictures.PictureGradient = .GUID & ".PictureGradient.Png"
                             .SystemPictures.PictureHatched = .GUID & ".PictureHatched.Png"

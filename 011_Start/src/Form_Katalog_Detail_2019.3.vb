@@ -102,9 +102,9 @@ Partial Public Class Form_Katalog_Detail_2019
                         ' The file names use the new GUID, so it has to be assigned before the
                         ' images are saved and named. A missing picture throws here, and the
                         ' fields already written above stay changed.
-                        Bild_Text.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureBoundary.Png", System.Drawing.Imaging.ImageFormat.Png)
-                        Bild_Color.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureGradient.Png", System.Drawing.Imaging.ImageFormat.Png)
-                        Bild_Farbe.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureHatched.Png", System.Drawing.Imaging.ImageFormat.Png)
+                        Bild_Text.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureBoundary.Png"), System.Drawing.Imaging.ImageFormat.Png)
+                        Bild_Color.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureGradient.Png"), System.Drawing.Imaging.ImageFormat.Png)
+                        Bild_Farbe.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureHatched.Png"), System.Drawing.Imaging.ImageFormat.Png)
                         .SystemPictures.PictureBoundary = .GUID & ".PictureBoundary.Png"
                         .SystemPictures.PictureGradient = .GUID & ".PictureGradient.Png"
                         .SystemPictures.PictureHatched = .GUID & ".PictureHatched.Png"

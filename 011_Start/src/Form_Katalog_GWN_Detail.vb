@@ -352,10 +352,10 @@ Public Class Form_Katalog_GWN_Detail
                             ' temp folder. The GUID was replaced just above, so a detail saved
                             ' with GUID "abc" and again with "def" leaves separate files. Pictures
                             ' loaded under the old GUID are not overwritten.
-                            bmPictureBoundary.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureBoundary.Png", System.Drawing.Imaging.ImageFormat.Png)
-                            bmPictureGradient.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureGradient.Png", System.Drawing.Imaging.ImageFormat.Png)
-                            bmPictureHatched.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureHatched.Png", System.Drawing.Imaging.ImageFormat.Png)
-                            bmPictureIsotherm.Save(VB_Version.TempPfad & "\" & .GUID & ".PictureIsotherm.Png", System.Drawing.Imaging.ImageFormat.Png)
+                            bmPictureBoundary.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureBoundary.Png"), System.Drawing.Imaging.ImageFormat.Png)
+                            bmPictureGradient.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureGradient.Png"), System.Drawing.Imaging.ImageFormat.Png)
+                            bmPictureHatched.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureHatched.Png"), System.Drawing.Imaging.ImageFormat.Png)
+                            bmPictureIsotherm.Save(IO.Path.Combine(VB_Version.TempPfad, .GUID & ".PictureIsotherm.Png"), System.Drawing.Imaging.ImageFormat.Png)
 
                             ' Wärmebrückenbildebehandlung nach Wertängerung entsprechend ändern
                             .SystemPictures.PictureBoundary = .GUID & ".PictureBoundary.Png"

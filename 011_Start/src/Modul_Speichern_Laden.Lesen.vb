@@ -124,7 +124,9 @@ Partial Module Modul_Speichern_Laden
                         Case "WB-014" : .Psi_Manuell = NodeText
                         Case "WB-015" : .Laenge_Formel = NodeText
                         Case "WB-016" : .Psi_Referenz = NodeText
+                            If .CalcType = "Katalog2019" Then .Gleichwertigkeit.Bauelement_Referenzwert_Ersatz = .Psi_Referenz
                         Case "WB-017" : .Kategorie = NodeText
+                            If .CalcType = "Katalog2019" Then .Gleichwertigkeit.Kategorie_Beiblatt = .Kategorie
                         Case "WB-018" : .Bb2ModuleCalcModus = NodeText
                         Case "WB-019" : .Geladene_Datei_Pruefung = NodeText
                         Case "WB-020" : .Geladene_Datei_Name = NodeText

@@ -133,18 +133,22 @@ Public Class KatalogTests
         Assert.Equal("", Wert(2, "GUID"))
     End Sub
 
-    <Fact>
-    Public Sub Referenzwert_und_Kategorie_des_Katalog_2019_Details_stehen_in_der_Uebersicht()
+    Private Shared Sub Rufe(Modul As String, Name As String, ParamArray Werte() As Object)
+        App.GetType("Start." & Modul, True).GetMethod(Name).Invoke(Nothing, Werte)
+    End Sub
+
+    ''' <summary>A new project in a data folder of its own, a Katalog 2019 entry inserted into slot 2 and its detail
+    ''' confirmed with a name and a length. Gives the data folder.</summary>
+    Private Shared Function Katalog_2019_einfuegen() As String
         Dim Ordner As String = IO.Path.Combine(IO.Path.GetTempPath(), "Start.KatalogTests-" & Guid.NewGuid().ToString("N"))
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Ordner)
-        App.GetType("Start.Modul_Start", True).GetMethod("Version_setzen").Invoke(Nothing, Nothing)
-        App.GetType("Start.Modul_Variablen", True).GetMethod("Variablen_Zuruecksetzen").Invoke(Nothing, Nothing)
+        Rufe("Modul_Start", "Version_setzen")
+        Rufe("Modul_Variablen", "Variablen_Zuruecksetzen")
         Slot_1_belegen()
         Using Suche As New Start.Form_Gleichwertig_Suche()
             Auswaehlen(Suche, "BauteilTreeHolzbauweise")
             Aufrufen(Suche, "Button_OK_Click", Nothing, EventArgs.Empty)
         End Using
-        ' The detail of the inserted entry, confirmed with a name and a length.
         Using Detail As New Start.Form_Katalog_Detail_2019(CStr(Wert(2, "GUID")))
             Detail.Show()
             Teil(Detail, "Text_Bezeichnung").Text = "Kellerboden"
@@ -152,12 +156,42 @@ Public Class KatalogTests
             Teil(Detail, "Text_Laenge").Text = "12"
             Aufrufen(Detail, "Button_OK_Click", Nothing, EventArgs.Empty)
         End Using
+        Return Ordner
+    End Function
+
+    ''' <summary>The entry's overview row shows its category and reference value.</summary>
+    Private Shared Sub Zeile_zeigt_Kategorie_und_Referenzwert()
         Using Uebersicht As New Start.Form_Waermebruecke_Uebersicht()
             Uebersicht.ListView_Waermebruecken_fuellen()
             Dim Zeile = CType(Teil(Uebersicht, "ListView1"), ListView).Items.Cast(Of ListViewItem)().Single(Function(Z) Z.Text = "Kellerboden")
             Assert.Equal("A", Zeile.SubItems(3).Text)
             Assert.Equal("≤ 0.06 W/(mK)", Zeile.SubItems(4).Text)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub Referenzwert_und_Kategorie_des_Katalog_2019_Details_stehen_in_der_Uebersicht()
+        Dim Ordner = Katalog_2019_einfuegen()
+        Zeile_zeigt_Kategorie_und_Referenzwert()
+        IO.Directory.Delete(Ordner, True)
+    End Sub
+
+    <Fact>
+    Public Sub Katalog_2019_Detail_behaelt_Werte_und_Bilder_nach_Speichern_und_Oeffnen()
+        Dim Ordner = Katalog_2019_einfuegen()
+        Dim Datei As String = IO.Path.Combine(Ordner, "Projekt.wbp")
+        Dim Version = App.GetType("Start.Modul_Variablen", True).GetField("VB_Version").GetValue(Nothing)
+        Dim Temp As String = Version.GetType().GetField("TempPfad").GetValue(Version)
+        Dim Bilder = {"PictureBoundary", "PictureGradient", "PictureHatched"}.Select(Function(B) IO.Path.Combine(Temp, CStr(Wert(2, "SystemPictures", B)))).ToArray()
+        Rufe("Modul_Speichern_Laden", "Bilder_Speichern", Datei & ".zip")
+        Rufe("Modul_Speichern_Laden", "Daten_Speichern", Datei)
+        ' Closed and opened again: the detail's pictures come back from the project's picture archive.
+        Array.ForEach(Bilder, AddressOf IO.File.Delete)
+        Rufe("Modul_Variablen", "Variablen_Zuruecksetzen")
+        Rufe("Modul_Speichern_Laden", "Daten_Laden", Datei)
+        Rufe("Modul_Speichern_Laden", "Bilder_Laden", Datei & ".zip")
+        Zeile_zeigt_Kategorie_und_Referenzwert()
+        Assert.All(Bilder, Sub(B) Assert.True(IO.File.Exists(B), B))
         IO.Directory.Delete(Ordner, True)
     End Sub
 
