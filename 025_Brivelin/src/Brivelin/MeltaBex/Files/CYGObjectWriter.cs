@@ -52,10 +52,10 @@ namespace Brivelin.MeltaBex.Files
 		/// </summary>
 		public CYGObjectWriter()
 		{
-			// Holds a single entry, so the writer offers exactly one file type with the extension
-			// "cygo".
+			// Holds a single entry, so the writer offers exactly one file type with the extensions
+			// "cygo" and "c1obj" (the catalog's object files, which the loader also takes).
 			supported = new FileTypeDescriptionList(1);
-			supported.Add(new FileTypeDescription(ResourceHelper.GetString("BrivelinObjectTypeDescription"), "cygo"));
+			supported.Add(new FileTypeDescription(ResourceHelper.GetString("BrivelinObjectTypeDescription"), "cygo", "c1obj"));
 			options = new WriterOptions();
 			// Preview properties default to on at 64x64. Run reads them back by property name, so
 			// the names must stay in place.
