@@ -1,8 +1,11 @@
 using System;
 using System.ComponentModel;
+using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using Brivelin.CyCatalog;
+using Brivelin.CyCatalog.ChunkData;
+using Brivelin.MeltaBex.Files;
 using Brivelin.MeltaBex.Public;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.IO;
@@ -28,6 +31,39 @@ public class ShippedCatalogTests
 
             ListView list = catalog.Controls.OfType<ListView>().Single(l => l.Visible);
             Assert.Equal(new[] { "Box" }, list.Items.Cast<ListViewItem>().Select(i => i.Text).ToArray());
+        }
+    }
+
+    [Fact]
+    public void ItemInfoTypedInChunkEditDialogIsInTheObjectFileAfterOk()
+    {
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+        IOManager.Initialize();
+        GlobalConfig.ReadExeConfigFile();
+        SceneManager.StartupInitialize();
+        string file = Path.Combine(Path.GetTempPath(), "Box" + Guid.NewGuid().ToString("N") + ".c1obj");
+        File.Copy(Path.Combine("Catalog", "Objects", "Box.c1obj"), file);
+        try
+        {
+            // As the catalog's Edit Info: the info page, Add, a company typed, OK.
+            using (ChunkEditDialog dialog = new ChunkEditDialog(file))
+            {
+                dialog.Show();
+                ((ComboBox)dialog.Controls.Find("mDataComboBox", true)[0]).SelectedIndex = 1;
+                ((ComboBox)dialog.Controls.Find("mOperationComboBox", true)[0]).SelectedIndex = (int)ChunkDataOperationType.Add;
+                dialog.Controls.Find("_txtbCompany", true)[0].Text = "Acme";
+                ((Button)dialog.Controls.Find("btnOK", true)[0]).PerformClick();
+            }
+
+            ISceneNode node = SceneManager.LoadSceneNode(file);
+            FileChunk[] chunks = new FileChunk[node.NonVisualChunks.Count];
+            node.NonVisualChunks.CopyTo(chunks, 0);
+            FileChunk info = chunks.Single(c => c.ChunkID == BrivelinChunkIDs.CYG_CHUNK_ID_INFO);
+            Assert.Equal("Acme", CygFile.DecodeInfoChunk(info).Product);
+        }
+        finally
+        {
+            File.Delete(file);
         }
     }
 }
