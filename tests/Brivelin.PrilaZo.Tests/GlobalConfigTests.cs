@@ -33,9 +33,11 @@ public class GlobalConfigTests
 
             Directory.CreateDirectory("PrilaZoTestCatalog");
             GlobalConfig.ReadExeConfigFile();
-            Assert.Equal(Path.Combine("PrilaZoTestCatalog", "Materials.sqlite"), GlobalConfig.DatabasePath);
+            // The relative root is made absolute against the current folder.
+            string catalog = Path.Combine(Environment.CurrentDirectory, "PrilaZoTestCatalog");
+            Assert.Equal(Path.Combine(catalog, "Materials.sqlite"), GlobalConfig.DatabasePath);
             PathList materials = IOManager.IORegistry[CyFileType.Material].DefaultPaths;
-            Assert.Equal(Path.Combine("PrilaZoTestCatalog", "Materials"), materials[0].Path);
+            Assert.Equal(Path.Combine(catalog, "Materials"), materials[0].Path);
             Assert.Equal(GlobalConfig.DatabasePath, materials[materials.Count - 1].Path);
             Assert.StartsWith(Path.Combine(Path.GetTempPath(), "PrilaZoTests"), materials.UserPath);
             Assert.True(Directory.Exists(materials.UserPath));

@@ -288,10 +288,13 @@ namespace Brivelin.PrilaZo
             {
                 // A relative UserStartupPath that does not exist as given is resolved against
                 // CommonApplicationData; an absolute one makes Path.Combine return it unchanged.
+                // One that exists as given is made absolute against the current folder, like the other
+                // branches' roots, so GetRelativePath matches the dialogs' absolute paths.
                 if (!Directory.Exists(_catalogPath))
                 {
                     _catalogPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), _catalogPath);
                 }
+                _catalogPath = Path.GetFullPath(_catalogPath);
             }
 
             // Every later path is built from the catalog folder, so startup stops here rather than
