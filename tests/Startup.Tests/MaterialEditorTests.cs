@@ -243,5 +243,31 @@ namespace Startup.Tests
             Assert.Equal(string.Empty, material.VisuMaterialFile);
             Press(dialog, "btnCancel");
         }
+
+        /// <summary>
+        /// A visual material chosen by its absolute path under the catalog (as the file dialog gives
+        /// it after its up entry) is kept relative to the material paths; OK writes it, and a fresh
+        /// load of the database loads it.
+        /// </summary>
+        [Fact]
+        public void VisualMaterialChosenByItsAbsolutePathIsKeptRelativeAndLoadsAgain()
+        {
+            AECMaterial material = new AECMaterial("Daemmung", false);
+            AECManager.MaterialDatabase.Root.Children[0].Materials.Add(material);
+            EditMaterialDatabaseDialog dialog = new EditMaterialDatabaseDialog();
+            dialog.Show();
+            AECMaterialDataBaseControl user = Tab(dialog, "mFieldTrainMaterialControl");
+            user.DatabaseTree.ActiveNode = NodeOf(user.DatabaseTree.Nodes[0], material);
+
+            string file = System.IO.Path.GetFullPath(System.IO.Path.Combine(Brivelin.PrilaZo.GlobalConfig.CatalogPath, "Materials", "Insulation.cym"));
+            using (Fill("fileNameCombo", file))
+                Handler(user, "OnVisuFile_Click");
+            Assert.Equal(System.IO.Path.Combine("*", "Insulation.cym"), material.VisuMaterialFile);
+            Press(dialog, "btnOK");
+
+            AECMaterialDatabase fresh = new AECMaterialDatabase();
+            fresh.ReadDatabase();
+            Assert.Equal("Insulation", fresh.FindMaterial("Daemmung").VisuMaterial.Name);
+        }
     }
 }
