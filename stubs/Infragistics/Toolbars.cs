@@ -401,6 +401,7 @@ namespace Infragistics.Win.UltraWinToolbars
 
         private void Rebuild()
         {
+            if (IsDisposed) return;	// posted before the form went: Windows Forms drops a disposed control's pending BeginInvoke
             refreshPending = false;
             if (ShowsToolbars)
             {
