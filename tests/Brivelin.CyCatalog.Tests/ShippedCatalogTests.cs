@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.ComponentModel;
 using System.IO;
 using System.Linq;
@@ -64,6 +65,29 @@ public class ShippedCatalogTests
         finally
         {
             File.Delete(file);
+        }
+    }
+
+    private static IEnumerable<Control> Descendants(Control c) { return c.Controls.Cast<Control>().SelectMany(d => new[] { d }.Concat(Descendants(d))); }
+
+    [Fact]
+    public void DatabaseTypeListPickRunsTheBranchOfThePickedItem()
+    {
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+        IOManager.Initialize();
+        GlobalConfig.ReadExeConfigFile();
+        using (Form form = new Form())
+        using (Catalog catalog = new Catalog())
+        {
+            form.Controls.Add(catalog);
+            form.Show();
+            catalog.ActiveCategory = ActiveCategory.DataBase;
+            Application.DoEvents();	// the toolbar's rebuild
+            ToolStripComboBox types = Descendants(catalog).OfType<ToolStrip>().SelectMany(s => s.Items.OfType<ToolStripComboBox>()).Single();
+            TreeView tree = Descendants(catalog).OfType<TreeView>().Single();	// the database tree, empty until a type is picked
+
+            types.SelectedIndex = 1;	// Categories: the architects of the shipped database
+            Assert.NotEmpty(tree.Nodes);
         }
     }
 }
