@@ -763,11 +763,19 @@ namespace Brivelin.CyGUI.Drawing
 					pen.StartCap = pen.EndCap = LineCap.Square;
 					return pen;										
 				}
+				case Drawing.LineStyle.DIN_128_21:
+				{
+					// The DIN pattern as V2DLine's DIN pen takes it, in multiples of the pen width;
+					// an edge gives no length, so it is worked out for a line 1000 widths long.
+					Pen pen = new Pen( lineColor, unitWidth );
+					GDILineStyle style = DrawUtil.LineStyleTable.GetGDILineStyle( penStyle );
+					if( style != null ) pen.DashPattern = style.LineElement.ComputeDINLinePattern( 1000f, 1f );
+					return pen;
+				}
 				default:
 				{
-					// Returns a shared system pen; callers that dispose it with a using block will
-					// throw.
-					return Pens.Transparent;					
+					// A new transparent pen, which the caller may dispose.
+					return new Pen( Color.Transparent );					
 				}
 			}			
 		}

@@ -173,8 +173,7 @@ namespace Brivelin.CyGUI.Drawing
                 }
                 else
                 {
-                    // Only a null pen is skipped; disposing Pens.Transparent here will throw, and
-                    // the exception is caught and logged below.
+                    // Only a null pen is skipped.
                     using (Pen pen = (this.data == null ? new Pen(Color.Black, 1.0f) : ((LineProperties)this.data).CreatePen(e.Graphics)))
                     {
                         if (pen != null)
