@@ -732,8 +732,9 @@ namespace Brivelin.CyGUI.Drawing
 					Pen pen = new Pen( lineColor, unitWidth );
 					SetPenStyle( pen );					
 					// Square caps extend each end by half the width, so a line covers its full
-					// length at corners.
-					pen.StartCap = pen.EndCap = LineCap.Square;
+					// length at corners. A dashed pen keeps flat caps: libgdiplus draws dashes
+					// with square caps as a solid line.
+					pen.StartCap = pen.EndCap = pen.DashStyle == DashStyle.Solid ? LineCap.Square : LineCap.Flat;
 					return pen;
 				}
 				case Drawing.LineStyle.Filled:
@@ -760,7 +761,7 @@ namespace Brivelin.CyGUI.Drawing
 					}
 
 					SetPenStyle( pen );
-					pen.StartCap = pen.EndCap = LineCap.Square;
+					pen.StartCap = pen.EndCap = pen.DashStyle == DashStyle.Solid ? LineCap.Square : LineCap.Flat;
 					return pen;										
 				}
 				case Drawing.LineStyle.DIN_128_21:
