@@ -305,6 +305,38 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             return count;
         }
 
+        /// <summary>Dark pixels of the drawn view within a pixel of the circle around 475, 300 of radius 75.</summary>
+        private static int InkedOnCircle(IView view)
+        {
+            System.Drawing.Bitmap drawn = Drawn(view);
+            int count = 0;
+            for (int x = 395; x <= 555; x++)
+                for (int y = 220; y <= 380; y++)
+                    if (System.Math.Abs(System.Math.Sqrt((x - 475) * (x - 475) + (y - 300) * (y - 300)) - 75) < 2 && drawn.GetPixel(x, y).GetBrightness() < 0.5f)
+                        count++;
+            return count;
+        }
+
+        /// <summary>A circle (its two points across it: centre 5, 1, radius 1) whose line page sets a DIN line style, or
+        /// the solid style with a dashed pen, draws its edge dashed: less ink than its solid edge, but more than half.</summary>
+        [Theory]
+        [InlineData(Brivelin.CyGUI.Drawing.LineStyle.DIN_128_21, Brivelin.CyGUI.Drawing.PenStyle.ISO128_02)]
+        [InlineData(Brivelin.CyGUI.Drawing.LineStyle.Solid, Brivelin.CyGUI.Drawing.PenStyle.Dash)]
+        public void ACircleDrawsItsEdgeDashedInADashedLineStyle(Brivelin.CyGUI.Drawing.LineStyle style, Brivelin.CyGUI.Drawing.PenStyle pen)
+        {
+            IView view = GraphicsView();
+            ClickTool("AddCircleCenterRadiusClick", view);
+            Give(view.Document, new Vector3(4, 1, 0), new Vector3(6, 1, 0));
+            BaseCircle circle = Assert.Single(view.ActiveFoil.BaseObjectList.Cast<object>().OfType<BaseCircle>());
+            circle.Props2D.LineProps.LineStyle = Brivelin.CyGUI.Drawing.LineStyle.Solid;
+            circle.Props2D.LineProps.PenStyle = Brivelin.CyGUI.Drawing.PenStyle.Solid;
+            int solid = InkedOnCircle(view);
+            circle.Props2D.LineProps.LineStyle = style;
+            circle.Props2D.LineProps.PenStyle = pen;
+
+            Assert.InRange(InkedOnCircle(view), solid / 2, solid * 9 / 10);
+        }
+
         /// <summary>The insulation rectangle (a side, then the width) draws the insulation over the whole width, not just
         /// the side's line.</summary>
         [Fact]
