@@ -732,8 +732,9 @@ namespace Brivelin.CyGUI.Drawing
 					Pen pen = new Pen( lineColor, unitWidth );
 					SetPenStyle( pen );					
 					// Square caps extend each end by half the width, so a line covers its full
-					// length at corners.
-					pen.StartCap = pen.EndCap = LineCap.Square;
+					// length at corners. A dashed pen keeps flat caps: libgdiplus draws dashes
+					// with square caps as a solid line.
+					pen.StartCap = pen.EndCap = pen.DashStyle == DashStyle.Solid ? LineCap.Square : LineCap.Flat;
 					return pen;
 				}
 				case Drawing.LineStyle.Filled:
@@ -760,14 +761,22 @@ namespace Brivelin.CyGUI.Drawing
 					}
 
 					SetPenStyle( pen );
-					pen.StartCap = pen.EndCap = LineCap.Square;
+					pen.StartCap = pen.EndCap = pen.DashStyle == DashStyle.Solid ? LineCap.Square : LineCap.Flat;
 					return pen;										
+				}
+				case Drawing.LineStyle.DIN_128_21:
+				{
+					// The DIN pattern as V2DLine's DIN pen takes it, in multiples of the pen width;
+					// an edge gives no length, so it is worked out for a line 1000 widths long.
+					Pen pen = new Pen( lineColor, unitWidth );
+					GDILineStyle style = DrawUtil.LineStyleTable.GetGDILineStyle( penStyle );
+					if( style != null ) pen.DashPattern = style.LineElement.ComputeDINLinePattern( 1000f, 1f );
+					return pen;
 				}
 				default:
 				{
-					// Returns a shared system pen; callers that dispose it with a using block will
-					// throw.
-					return Pens.Transparent;					
+					// A new transparent pen, which the caller may dispose.
+					return new Pen( Color.Transparent );					
 				}
 			}			
 		}
