@@ -162,7 +162,12 @@ namespace Infragistics.Win.UltraWinToolbars
         public ComboBoxTool(string key) : base(key) { }
         public ValueList ValueList { get; set; } = new ValueList();
         public int MaxLength { get; set; }
-        public object SelectedItem { get; set; }
+        /// <summary>The value list's selected item (the one picked in the drop-down); null selects none.</summary>
+        public object SelectedItem
+        {
+            get { return ValueList?.SelectedItem; }
+            set { if (ValueList != null) ValueList.SelectedIndex = ValueList.ValueListItems.IndexOf(value as ValueListItem); }
+        }
         public string Text { get; set; }
     }
 

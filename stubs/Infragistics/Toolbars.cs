@@ -557,7 +557,7 @@ namespace Infragistics.Win.UltraWinToolbars
             {
                 var box = NoFinalizer(new ToolStripComboBox { ToolTipText = shared.ToolTipText ?? shared.Caption, Enabled = shared.Enabled, DropDownStyle = ComboBoxStyle.DropDownList });
                 if (combo.ValueList != null) foreach (var item in combo.ValueList.ValueListItems) box.Items.Add(item);
-                box.SelectedIndexChanged += (s, e) => { if (combo.ValueList != null) combo.ValueList.SelectedIndex = box.SelectedIndex; combo.SelectedItem = box.SelectedItem; manager.OnToolValueChanged(root); };
+                box.SelectedIndexChanged += (s, e) => { if (combo.ValueList != null) combo.ValueList.SelectedIndex = box.SelectedIndex; manager.OnToolValueChanged(root); };
                 return box;
             }
             if (root is LabelTool)
