@@ -68,6 +68,38 @@ public class ShippedCatalogTests
         }
     }
 
+    [Fact]
+    public void SnapPointsOfAnObjectWrittenAndReadAgainTwiceAreTheSaved()
+    {
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+        IOManager.Initialize();
+        GlobalConfig.ReadExeConfigFile();
+        SceneManager.StartupInitialize();
+        string file = Path.Combine(Path.GetTempPath(), "Box" + Guid.NewGuid().ToString("N") + ".c1obj");
+        File.Copy(Path.Combine("Catalog", "Objects", "Box.c1obj"), file);
+        try
+        {
+            // As the catalog's Edit Info (Snaps): the dialog's point list, then OK, which writes the object.
+            Func<bool, string[]> snaps = ok =>
+            {
+                using (SnapEditDialog dialog = new SnapEditDialog(file))
+                {
+                    dialog.Show();
+                    string[] points = ((ListBox)dialog.Controls.Find("pointList", true)[0]).Items.Cast<string>().ToArray();
+                    if (ok) ((Button)dialog.Controls.Find("btnOK", true)[0]).PerformClick();
+                    return points;
+                }
+            };
+            string[] saved = snaps(true);
+            snaps(true);
+            Assert.Equal(saved, snaps(false));
+        }
+        finally
+        {
+            File.Delete(file);
+        }
+    }
+
     private static IEnumerable<Control> Descendants(Control c) { return c.Controls.Cast<Control>().SelectMany(d => new[] { d }.Concat(Descendants(d))); }
 
     [Fact]

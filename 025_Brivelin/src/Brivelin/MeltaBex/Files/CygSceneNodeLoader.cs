@@ -442,6 +442,9 @@ namespace Brivelin.MeltaBex.Files
 						}
 					}
 
+					// The stored lists replace the points the node made itself (a box's corners): the
+					// writer stores all of a node's snap points, and none for a node that had none.
+					n.SnapPoints.Clear();
 					if (CO.SnapPoints != null)
 					{
 						// Snap point lists are paired with node GUIDs by index; every list whose
