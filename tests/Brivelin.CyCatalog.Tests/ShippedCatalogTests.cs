@@ -38,12 +38,7 @@ public class ShippedCatalogTests
     [Fact]
     public void ItemInfoTypedInChunkEditDialogIsInTheObjectFileAfterOk()
     {
-        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
-        IOManager.Initialize();
-        GlobalConfig.ReadExeConfigFile();
-        SceneManager.StartupInitialize();
-        string file = Path.Combine(Path.GetTempPath(), "Box" + Guid.NewGuid().ToString("N") + ".c1obj");
-        File.Copy(Path.Combine("Catalog", "Objects", "Box.c1obj"), file);
+        string file = ShippedBoxCopy();
         try
         {
             // As the catalog's Edit Info: the info page, Add, a company typed, OK.
@@ -71,12 +66,7 @@ public class ShippedCatalogTests
     [Fact]
     public void SnapPointsOfAnObjectWrittenAndReadAgainTwiceAreTheSaved()
     {
-        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
-        IOManager.Initialize();
-        GlobalConfig.ReadExeConfigFile();
-        SceneManager.StartupInitialize();
-        string file = Path.Combine(Path.GetTempPath(), "Box" + Guid.NewGuid().ToString("N") + ".c1obj");
-        File.Copy(Path.Combine("Catalog", "Objects", "Box.c1obj"), file);
+        string file = ShippedBoxCopy();
         try
         {
             // As the catalog's Edit Info (Snaps): the dialog's point list, then OK, which writes the object.
@@ -98,6 +88,18 @@ public class ShippedCatalogTests
         {
             File.Delete(file);
         }
+    }
+
+    // As the main program's start, then a copy of the shipped Box to edit.
+    private static string ShippedBoxCopy()
+    {
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+        IOManager.Initialize();
+        GlobalConfig.ReadExeConfigFile();
+        SceneManager.StartupInitialize();
+        string file = Path.Combine(Path.GetTempPath(), "Box" + Guid.NewGuid().ToString("N") + ".c1obj");
+        File.Copy(Path.Combine("Catalog", "Objects", "Box.c1obj"), file);
+        return file;
     }
 
     private static IEnumerable<Control> Descendants(Control c) { return c.Controls.Cast<Control>().SelectMany(d => new[] { d }.Concat(Descendants(d))); }
