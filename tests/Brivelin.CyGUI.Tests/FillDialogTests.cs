@@ -69,5 +69,26 @@ namespace Brivelin.CyGUI.Tests
                 Assert.Contains(Enumerable.Range(0, 100).Select(y => bitmap.GetPixel(50, y)), c => c.GetBrightness() < 0.5f);
             }
         }
+
+        /// <summary>A custom hatch at 45° (the layer page keeps the angle in radians) fills the whole shape: its lines
+        /// cross every 25-pixel cell of a 200 × 100 rectangle, the corner left of the rotated origin too.</summary>
+        [Fact]
+        public void ACustomHatchAt45DegreesFillsTheWholeShape()
+        {
+            FillProperties fill = new FillProperties { FillStyle = FillStyle.CustomHatch };
+            fill.CHatch.CHatchDesignList[0].DAngle = System.Math.PI / 4;
+            fill.CHatch.CHatchDesignList[0].CHatchLineList[0].BCreate = true;
+            fill.CHatch.CHatchDesignList[0].CHatchLineList[0].DDistance = 0.003;
+            using (Bitmap bitmap = new Bitmap(200, 100))
+            {
+                using (Graphics g = Graphics.FromImage(bitmap))
+                using (Brush brush = fill.CreateBrush(new Rectangle(0, 0, 200, 100)))
+                {
+                    g.Clear(Color.White);
+                    g.FillRectangle(brush, 0, 0, 200, 100);
+                }
+                Assert.All(Enumerable.Range(0, 32), cell => Assert.Contains(Enumerable.Range(0, 625).Select(i => bitmap.GetPixel(cell % 8 * 25 + i % 25, cell / 8 * 25 + i / 25)), c => c.GetBrightness() < 0.5f));
+            }
+        }
     }
 }

@@ -335,14 +335,24 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
                 // hatch lines are then drawn horizontally in the rotated space.
                 translate.RotateAt(-angle, new System.Drawing.PointF(0, 0), MatrixOrder.Append);
                 g.Transform = translate;
+                // libgdiplus gives a rotated graphics' VisibleClipBounds with only part of the area or none. The
+                // clip is set to the bitmap's area in the rotated coordinates, the bounds Windows Forms gives, and
+                // the lines are drawn across its ClipBounds.
+                using (GraphicsPath area = new GraphicsPath())
+                {
+                    area.AddRectangle(new RectangleF(0, 0, width, height));
+                    translate.Invert();
+                    area.Transform(translate);
+                    g.SetClip(area.GetBounds());
+                }
                 
-                double ypos = g.VisibleClipBounds.Top;
+                double ypos = g.ClipBounds.Top;
                 bool firstLine = true;
 
                 // Each pass advances ypos through every line of the design. The loop stops when a
                 // whole pass draws nothing, which covers the spacing being under one pixel or
                 // every line having its create flag off.
-                while ((float)ypos < g.VisibleClipBounds.Height)
+                while ((float)ypos < g.ClipBounds.Height)
                 {
                     bool lineDrawn = false;
                     foreach (CustomHatchLine line in item.CHatchLineList)
@@ -415,13 +425,13 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
                         pen.DashStyle = System.Drawing.Drawing2D.DashStyle.Custom;
                         pen.Width = lineSettings.SetGraphicsUnitWidth(g);
 
-                        double sliceLength = g.VisibleClipBounds.Width;
+                        double sliceLength = g.ClipBounds.Width;
                         // The dash pattern is worked out for the visible width and the line width,
                         // so that the dashes fit the length of the line.
                         pen.DashPattern = gdiLineStyle.LineElement.ComputeDINLinePattern((float)sliceLength, lineSettings.Width);
 
-                        PointF p1 = new PointF(g.VisibleClipBounds.Left, (float)ypos);
-                        PointF p2 = new PointF(g.VisibleClipBounds.Right, p1.Y);
+                        PointF p1 = new PointF(g.ClipBounds.Left, (float)ypos);
+                        PointF p2 = new PointF(g.ClipBounds.Right, p1.Y);
                         g.DrawLine(pen, p1, p2);
                     }
                 }
@@ -439,14 +449,14 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
                         pen.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid;
                         pen.Width = lineSettings.SetGraphicsUnitWidth(g);
 
-                        double slicelength = g.VisibleClipBounds.Width;
+                        double slicelength = g.ClipBounds.Width;
                         gdiDeviationStyle.CalculateScale(chatchLine.DDeviation * scale);
 
                         BaseList<PointF> lineInfo = gdiDeviationStyle.CreateLinePoints(slicelength);
                         PointF[] points = new PointF[lineInfo.Count];
                         for (int i = 0; i < lineInfo.Count; i++)
                         {
-                            points[i].X = lineInfo[i].X + g.VisibleClipBounds.Left;
+                            points[i].X = lineInfo[i].X + g.ClipBounds.Left;
                             points[i].Y = lineInfo[i].Y + (float)ypos;
                         }
 
@@ -468,7 +478,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
                 {
                     if (linepen != null)
                     {
-                        g.DrawLine(linepen, g.VisibleClipBounds.Left, (float)ypos, g.VisibleClipBounds.Right, (float)ypos);
+                        g.DrawLine(linepen, g.ClipBounds.Left, (float)ypos, g.ClipBounds.Right, (float)ypos);
                     }
                 }
             }                        
