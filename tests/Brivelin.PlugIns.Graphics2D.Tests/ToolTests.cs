@@ -246,14 +246,25 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             typeof(Graphics2D).GetMethod(handler, BindingFlags.Static | BindingFlags.NonPublic).Invoke(null, new object[] { view, System.Guid.Empty });
         }
 
+        [System.Runtime.InteropServices.DllImport("gdiplus")]
+        private static extern int GdipSetVisibleClip_linux(System.IntPtr graphics, ref System.Drawing.Rectangle bounds);
+
         /// <summary>The view drawn as the window paints it, showing x -1..9 and y -3..5 on 800 x 600 pixels (75 a unit,
-        /// the origin at 100, 375).</summary>
-        private static System.Drawing.Bitmap Drawn(IView view)
+        /// the origin at 100, 375). On paper it is drawn as OnPrintPage draws it (pixel unit, clipped to the page) on a page
+        /// libgdiplus gives the bounds it gives a printer's page, {0,0,0,0} (Mono sets them for window graphics only).</summary>
+        private static System.Drawing.Bitmap Drawn(IView view, bool onPaper = false)
         {
             System.Drawing.Bitmap bitmap = new System.Drawing.Bitmap(800, 600);
             ((ViewMap2D)view.ViewMap).InitViewMap(new ViewMap2D.CoordTrans(new System.Drawing.Rectangle(0, 0, 800, 600), new Vector3(-1, -3, 0), new Vector3(9, 5, 0)));
             System.Drawing.Graphics g = System.Drawing.Graphics.FromImage(bitmap);
             g.Clear(System.Drawing.Color.White);
+            if (onPaper)
+            {
+                System.Drawing.Rectangle none = System.Drawing.Rectangle.Empty;
+                GdipSetVisibleClip_linux((System.IntPtr)typeof(System.Drawing.Graphics).GetField("nativeObject", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(g), ref none);
+                g.PageUnit = System.Drawing.GraphicsUnit.Pixel;
+                g.SetClip(new System.Drawing.Rectangle(0, 0, 800, 600));
+            }
             ((ViewMap2D)view.ViewMap).DrawAll(g, new System.Drawing.Rectangle(0, 0, 800, 600));
             return bitmap;
         }
@@ -335,6 +346,28 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             circle.Props2D.LineProps.PenStyle = pen;
 
             Assert.InRange(InkedOnCircle(view), solid / 2, solid * 9 / 10);
+        }
+
+        /// <summary>A rectangle (0, 0 to 4, 3) filled with a custom hatch (lines 0.2 apart, 15 pixels) draws its hatch lines
+        /// across it, near its lower left and its upper right corner: a hatch at 0 degrees on paper.</summary>
+        [Theory]
+        [InlineData(0, true)]
+        public void ARectangleWithACustomHatchDrawsItsHatchLinesAcrossIt(int degrees, bool onPaper)
+        {
+            IView view = GraphicsView();
+            ClickTool("AddRectClick", view);
+            Give(view.Document, new Vector3(0, 0, 0), new Vector3(4, 3, 0));
+            Brivelin.CyGUI.Drawing.CustomHatches.CustomHatch hatch = new Brivelin.CyGUI.Drawing.CustomHatches.CustomHatch { Name = "Lines" };
+            hatch.CHatchDesignList[0].DAngle = degrees * System.Math.PI / 180;
+            hatch.CHatchDesignList[0].CHatchLineList[0].BCreate = true;
+            hatch.CHatchDesignList[0].CHatchLineList[0].DDistance = 0.2;
+            BaseRect rect = Assert.Single(view.ActiveFoil.BaseObjectList.Cast<object>().OfType<BaseRect>());
+            rect.Props2D.FillProps.FillStyle = Brivelin.CyGUI.Drawing.FillStyle.CustomHatch;
+            rect.Props2D.FillProps.CHatch = hatch;
+
+            System.Drawing.Bitmap drawn = Drawn(view, onPaper);
+            Assert.True(Inked(drawn, 110, 300, 170, 365) > 20);
+            Assert.True(Inked(drawn, 330, 160, 390, 225) > 20);
         }
 
         /// <summary>The insulation rectangle (a side, then the width) draws the insulation over the whole width, not just

@@ -474,6 +474,7 @@ namespace Brivelin.CyCore.V2D
 			try
 			{
 				RectangleF cr = graphics.VisibleClipBounds;
+				if (cr.IsEmpty) cr = graphics.ClipBounds;	// libgdiplus gives a printer's page no visible bounds; Windows gives its clip
 				Vector2 min = vm2.DCtoViewManC(Point.Round(new PointF(cr.Left, cr.Bottom)));
 				Vector2 max = vm2.DCtoViewManC(Point.Round(new PointF(cr.Right, cr.Top)));
 				RectangleF clip = new RectangleF((float)min.x, (float)min.y, (float)(max.x - min.x), (float)(max.y - min.y));
