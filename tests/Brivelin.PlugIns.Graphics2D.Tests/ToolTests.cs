@@ -349,9 +349,10 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
         }
 
         /// <summary>A rectangle (0, 0 to 4, 3) filled with a custom hatch (lines 0.2 apart, 15 pixels) draws its hatch lines
-        /// across it, near its lower left and its upper right corner: a hatch at 0 degrees on paper.</summary>
+        /// across it, near its lower left and its upper right corner: a hatch at 0 degrees on paper, one at 45 on screen.</summary>
         [Theory]
         [InlineData(0, true)]
+        [InlineData(45, false)]
         public void ARectangleWithACustomHatchDrawsItsHatchLinesAcrossIt(int degrees, bool onPaper)
         {
             IView view = GraphicsView();

@@ -589,14 +589,14 @@ namespace Brivelin.CyCore.V2D
 		/// </summary>
 		private void DrawPenAndPoint(ViewMap2D viewMap2d, PointF pposo, Graphics graphics, List<object> pensAndPoints, int vth, double offset)
 		{
-			if (graphics.VisibleClipBounds.Right > 0)
+			if (graphics.ClipBounds.Right > 0)
 			{
-				PointF posz = new PointF(0, -(float)offset), curp = new PointF(graphics.VisibleClipBounds.Right, posz.Y);
+				PointF posz = new PointF(0, -(float)offset), curp = new PointF(graphics.ClipBounds.Right, posz.Y);
 				this.DrawPenAndPoint(viewMap2d, graphics, pensAndPoints, vth, ref posz, ref curp);
 			}
-			if (graphics.VisibleClipBounds.Left < 0)
+			if (graphics.ClipBounds.Left < 0)
 			{
-				PointF posz = new PointF(0, -(float)offset), curp = new PointF(graphics.VisibleClipBounds.Left, posz.Y);
+				PointF posz = new PointF(0, -(float)offset), curp = new PointF(graphics.ClipBounds.Left, posz.Y);
 				this.DrawPenAndPoint(viewMap2d, graphics, pensAndPoints, vth, ref posz, ref curp);
 			}
 		}
@@ -822,6 +822,14 @@ namespace Brivelin.CyCore.V2D
 						graphics1.Transform = new Matrix();
 						graphics1.RotateTransform(dragree, MatrixOrder.Append);
 						graphics1.TranslateTransform(xPoint, yPoint, MatrixOrder.Append);
+						// libgdiplus gives a rotated graphics' VisibleClipBounds with part of the bitmap's area or none: the clip
+						// is set to the bitmap's area in the rotated coordinates, the bounds Windows Forms gives, and read back.
+						Matrix toBitmap = graphics1.Transform;
+						toBitmap.Invert();
+						GraphicsPath area = new GraphicsPath();
+						area.AddRectangle(recta);
+						area.Transform(toBitmap);
+						graphics1.SetClip(area.GetBounds());
 
 						bool beCreate = false;
 						double osffer = 0;
@@ -829,7 +837,7 @@ namespace Brivelin.CyCore.V2D
 						bool beTurn = true;
 						// First fills rows downward to the clip bottom, then resets the offset and
 						// fills rows upward past the clip top.
-						while (h < graphics1.VisibleClipBounds.Bottom)
+						while (h < graphics1.ClipBounds.Bottom)
 						{
 							if (!DrawLineFromPointToPoint(viewMap, graphics1, ref posi, scale, design, pens, ref osffer, ref beCreate, ref h, ref beTurn, ref graphicsnum))
 								break;
@@ -837,7 +845,7 @@ namespace Brivelin.CyCore.V2D
 						osffer = 0;
 						h = 0;
 
-						while (h > graphics1.VisibleClipBounds.Top)
+						while (h > graphics1.ClipBounds.Top)
 						{
 							if (!DrawLineFromPointToPoint1(viewMap, graphics1, ref posi, scale, design, pens, ref osffer, ref beCreate, ref h, ref graphicsnum))
 								break;
