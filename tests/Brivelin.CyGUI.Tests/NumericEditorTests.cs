@@ -13,7 +13,10 @@ namespace Brivelin.CyGUI.Tests
         private static void TypeAndLeave(NumericEditor editor, string text)
         {
             TextBox box = editor.Controls.OfType<TextBox>().Single();
-            box.Text = text;
+            if (text != null)
+            {
+                box.Text = text;
+            }
             typeof(Control).GetMethod("OnLeave", BindingFlags.NonPublic | BindingFlags.Instance)
                 .Invoke(box, new object[] { EventArgs.Empty });
         }
@@ -41,6 +44,9 @@ namespace Brivelin.CyGUI.Tests
 
             editor.Value = -50;                  // set by code: clamped to the minimum too
             Assert.Equal(-10.0, editor.Value, 9);
+            editor.Value = 0.004;                // shown rounded as 0.00: leaving it untouched keeps the value
+            TypeAndLeave(editor, null);
+            Assert.Equal(0.004, editor.Value, 9);
         }
     }
 }

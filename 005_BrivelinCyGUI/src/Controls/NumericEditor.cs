@@ -30,6 +30,7 @@ namespace Brivelin.CyGUI.Controls
         private int labelWidth = 60;
         private bool initializing;
         private bool settingText;
+        private bool typed;
 
         /// <summary>
         /// Raised after Value has changed, by code or by a committed entry.
@@ -313,10 +314,15 @@ namespace Brivelin.CyGUI.Controls
 
         /// <summary>
         /// Takes the typed text as the new value; text that is no number shows the last value again.
+        /// Untouched text is not taken: it is shown rounded, so the value stays as it is.
         /// </summary>
         private void CommitText()
         {
             double parsed;
+            if (!this.typed)
+            {
+                return;
+            }
             if (this.TryParseText(this.textBox.Text, out parsed))
             {
                 this.SetValue(parsed);
@@ -332,6 +338,7 @@ namespace Brivelin.CyGUI.Controls
             this.settingText = true;
             this.textBox.Text = this.FormatValue(this.value);
             this.settingText = false;
+            this.typed = false;
         }
 
         private void UpdateLabel()
@@ -370,6 +377,7 @@ namespace Brivelin.CyGUI.Controls
         {
             if (!this.settingText)
             {
+                this.typed = true;
                 this.OnValueChanging(EventArgs.Empty);
             }
         }
