@@ -824,12 +824,14 @@ namespace Brivelin.CyCore.V2D
 						graphics1.TranslateTransform(xPoint, yPoint, MatrixOrder.Append);
 						// libgdiplus gives a rotated graphics' VisibleClipBounds with part of the bitmap's area or none: the clip
 						// is set to the bitmap's area in the rotated coordinates, the bounds Windows Forms gives, and read back.
-						Matrix toBitmap = graphics1.Transform;
-						toBitmap.Invert();
-						GraphicsPath area = new GraphicsPath();
-						area.AddRectangle(recta);
-						area.Transform(toBitmap);
-						graphics1.SetClip(area.GetBounds());
+						using (Matrix toBitmap = graphics1.Transform)
+						using (GraphicsPath area = new GraphicsPath())
+						{
+							toBitmap.Invert();
+							area.AddRectangle(recta);
+							area.Transform(toBitmap);
+							graphics1.SetClip(area.GetBounds());
+						}
 
 						bool beCreate = false;
 						double osffer = 0;
