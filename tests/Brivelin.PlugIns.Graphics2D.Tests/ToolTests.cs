@@ -349,11 +349,14 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
         }
 
         /// <summary>A rectangle (0, 0 to 4, 3) filled with a custom hatch (lines 0.2 apart, 15 pixels) draws its hatch lines
-        /// across it, near its lower left and its upper right corner: a hatch at 0 degrees on paper, one at 45 on screen.</summary>
+        /// across it, near its lower left and its upper right corner: a hatch at 0 degrees on paper, one at 45 on screen.
+        /// Its lines cross the column x = 2 every 15 pixels on screen (21 at 45 degrees); on paper the hatch is scaled to
+        /// the points libgdiplus draws a printer's texture in, so the test's page (96 dpi, textures in pixels) has them
+        /// 15 * 72 / 96 pixels apart, and thinner (grey, but darker than the view's grid).</summary>
         [Theory]
-        [InlineData(0, true)]
-        [InlineData(45, false)]
-        public void ARectangleWithACustomHatchDrawsItsHatchLinesAcrossIt(int degrees, bool onPaper)
+        [InlineData(0, true, 19)]
+        [InlineData(45, false, 10)]
+        public void ARectangleWithACustomHatchDrawsItsHatchLinesAcrossIt(int degrees, bool onPaper, int linesAcrossColumn)
         {
             IView view = GraphicsView();
             ClickTool("AddRectClick", view);
@@ -369,6 +372,11 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             System.Drawing.Bitmap drawn = Drawn(view, onPaper);
             Assert.True(Inked(drawn, 110, 300, 170, 365) > 20);
             Assert.True(Inked(drawn, 330, 160, 390, 225) > 20);
+            int lines = 0;
+            for (int y = 155; y <= 370; y++)
+                if (drawn.GetPixel(250, y).GetBrightness() < 0.6f && drawn.GetPixel(250, y - 1).GetBrightness() >= 0.6f)
+                    lines++;
+            Assert.Equal(linesAcrossColumn, lines);
         }
 
         /// <summary>The insulation rectangle (a side, then the width) draws the insulation over the whole width, not just

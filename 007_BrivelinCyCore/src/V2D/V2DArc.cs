@@ -98,6 +98,8 @@ namespace Brivelin.CyCore.V2D
                             Rectangle rect = DrawUtil.ComputeBounds(points.ToArray());
                             fillProperties.TransformBrush(brush, rect);
                         }
+                        if (fillProperties.FillStyle == FillStyle.CustomHatch)
+                            V2DPolygon.ScaleTextureToPrinterPage(graphics, (TextureBrush)brush);
                         graphics.FillPath(brush, gPath);
                     }
                 }

@@ -284,6 +284,7 @@ namespace Brivelin.CyCore.V2D
                     // texture by the same offset puts the pattern pixels back over their screen
                     // positions.
                     tb.TranslateTransform(rect.Left, rect.Top, MatrixOrder.Append);
+                    V2DPolygon.ScaleTextureToPrinterPage(graphics, tb);
                 }
 
                 graphics.FillPolygon(bgbrush, p);

@@ -494,6 +494,16 @@ namespace Brivelin.CyCore.V2D
 
 		}
 		/// <summary>
+		/// libgdiplus draws a texture brush on a printer's page (the one with no visible bounds, above) in points, whatever the
+		/// page unit; a brush built and placed in the page's pixels is scaled to points there, so it prints as the screen
+		/// shows it. The screen, the print preview and Windows keep the brush as it is.
+		/// </summary>
+		internal static void ScaleTextureToPrinterPage(Graphics graphics, TextureBrush brush)
+		{
+			if (graphics.VisibleClipBounds.IsEmpty)
+				brush.ScaleTransform(72f / graphics.DpiX, 72f / graphics.DpiY, MatrixOrder.Append);
+		}
+		/// <summary>
 		/// Walks the design's lines from last to first, matching them backward against the pen
 		/// list, and draws one row per created line, stepping upward. A step below about one pixel
 		/// sets h to MaxValue and returns false. This ends the caller's loop instead of repeating
@@ -756,6 +766,7 @@ namespace Brivelin.CyCore.V2D
 					TextureBrush tb1 = tb as TextureBrush;
 
 					tb1.TranslateTransform(bitmapRect.Left, bitmapRect.Top, MatrixOrder.Append);
+					ScaleTextureToPrinterPage(graphics, tb1);
 
 					graphics.FillPath(tb, gp);
 				}
