@@ -270,16 +270,23 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
         }
 
         /// <summary>The picture tool: a PNG's path typed into its file dialog's name box and OK, then two points; the picture
-        /// object holds the file's picture and the view draws it in the rectangle.</summary>
-        [Fact]
-        public void APictureInsertedByThePictureToolHoldsTheFilesPictureAndIsDrawn()
+        /// object holds the file's picture and the view draws it in the rectangle (x 100..400), its red left half up to 250.
+        /// On paper it is scaled from the page's pixels to the points libgdiplus draws a printer's texture in, so on the
+        /// test's page (96 dpi, textures in pixels) the picture spans 75..300 and 225 is in its blue right half.</summary>
+        [Theory]
+        [InlineData(false, System.Drawing.KnownColor.Red)]
+        [InlineData(true, System.Drawing.KnownColor.Blue)]
+        public void APictureInsertedByThePictureToolHoldsTheFilesPictureAndIsDrawn(bool onPaper, System.Drawing.KnownColor drawnAt225)
         {
             IView view = GraphicsView();
             string png = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "g2d-picture-" + System.Guid.NewGuid().ToString("N") + ".png");
             using (System.Drawing.Bitmap picture = new System.Drawing.Bitmap(40, 20))
             {
                 using (System.Drawing.Graphics g = System.Drawing.Graphics.FromImage(picture))
+                {
                     g.Clear(System.Drawing.Color.Red);
+                    g.FillRectangle(System.Drawing.Brushes.Blue, 20, 0, 20, 20);
+                }
                 picture.Save(png, System.Drawing.Imaging.ImageFormat.Png);
             }
             System.Windows.Forms.Timer user = new System.Windows.Forms.Timer { Interval = 50 };
@@ -301,8 +308,8 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             BaseImage image = Assert.Single(view.ActiveFoil.BaseObjectList.Cast<object>().OfType<BaseImage>());
             System.Drawing.Bitmap held = Assert.IsAssignableFrom<System.Drawing.Bitmap>(image.Props2D.FillProps.Image);
             Assert.Equal(new System.Drawing.Size(40, 20), held.Size);
-            Assert.Equal(System.Drawing.Color.Red.ToArgb(), held.GetPixel(20, 10).ToArgb());
-            Assert.Equal(System.Drawing.Color.Red.ToArgb(), Drawn(view).GetPixel(300, 250).ToArgb());
+            Assert.Equal(System.Drawing.Color.Red.ToArgb(), held.GetPixel(10, 10).ToArgb());
+            Assert.Equal(System.Drawing.Color.FromKnownColor(drawnAt225).ToArgb(), Drawn(view, onPaper).GetPixel(225, 300).ToArgb());
         }
 
         /// <summary>Dark pixels of the drawn view within a box.</summary>

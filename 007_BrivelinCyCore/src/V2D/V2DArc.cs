@@ -98,8 +98,7 @@ namespace Brivelin.CyCore.V2D
                             Rectangle rect = DrawUtil.ComputeBounds(points.ToArray());
                             fillProperties.TransformBrush(brush, rect);
                         }
-                        if (fillProperties.FillStyle == FillStyle.CustomHatch)
-                            V2DPolygon.ScaleTextureToPrinterPage(graphics, (TextureBrush)brush);
+                        V2DPolygon.ScaleTextureToPrinterPage(graphics, brush);
                         graphics.FillPath(brush, gPath);
                     }
                 }

@@ -133,6 +133,7 @@ namespace Brivelin.CyCore.V2D
                             mat.Rotate((float)(angle), MatrixOrder.Append);
                             mat.Translate(points[0].X, (float)points[0].Y, MatrixOrder.Append);
                             textureBrush.Transform = mat;
+                            V2DPolygon.ScaleTextureToPrinterPage(graphics, textureBrush);
                         }
                         
                         graphics.FillPath(brush, gp);

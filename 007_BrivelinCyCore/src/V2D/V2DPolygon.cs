@@ -494,14 +494,18 @@ namespace Brivelin.CyCore.V2D
 
 		}
 		/// <summary>
-		/// libgdiplus draws a texture brush on a printer's page (the one with no visible bounds, above) in points, whatever the
-		/// page unit; a brush built and placed in the page's pixels is scaled to points there, so it prints as the screen
-		/// shows it. The screen, the print preview and Windows keep the brush as it is.
+		/// libgdiplus draws a texture or linear gradient brush on a printer's page (the one with no visible bounds, above) in
+		/// points, whatever the page unit; a brush built and placed in the page's pixels is scaled to points there, so it prints
+		/// as the screen shows it. Other brushes, the screen, the print preview and Windows keep the brush as it is.
 		/// </summary>
-		internal static void ScaleTextureToPrinterPage(Graphics graphics, TextureBrush brush)
+		internal static void ScaleTextureToPrinterPage(Graphics graphics, Brush brush)
 		{
-			if (graphics.VisibleClipBounds.IsEmpty)
-				brush.ScaleTransform(72f / graphics.DpiX, 72f / graphics.DpiY, MatrixOrder.Append);
+			if (!graphics.VisibleClipBounds.IsEmpty)
+				return;
+			if (brush is TextureBrush)
+				((TextureBrush)brush).ScaleTransform(72f / graphics.DpiX, 72f / graphics.DpiY, MatrixOrder.Append);
+			else if (brush is LinearGradientBrush)
+				((LinearGradientBrush)brush).ScaleTransform(72f / graphics.DpiX, 72f / graphics.DpiY, MatrixOrder.Append);
 		}
 		/// <summary>
 		/// Walks the design's lines from last to first, matching them backward against the pen
@@ -710,6 +714,7 @@ namespace Brivelin.CyCore.V2D
 					{
 						Rectangle b = DrawUtil.ComputeBounds(p.ToArray());
 						fillProperties.TransformBrush(fillBrush, b);
+						ScaleTextureToPrinterPage(graphics, fillBrush);
 					}
 					graphics.FillPath(fillBrush, gp);
 				}
