@@ -69,6 +69,18 @@ namespace Brivelin.Plugins.C1DxfDwg.Tests
         }
 
         [Fact]
+        public void AFilledSolidComesInWithAllFourCornersInOutlineOrder()
+        {
+            // a SOLID gives its corners as 1, 2, 3, 4 with 3 and 4 crossed: 1-2-4-3 goes round the outline
+            string solid = "0\nSOLID\n8\n0\n10\n0\n20\n0\n11\n4\n21\n0\n12\n0\n22\n3\n13\n4\n23\n3\n";
+            Poly2 outline = ((V2DPolygon)Assert.Single(Import(Header + solid + Footer).Cast<object>())).Poly.Contours[0];
+
+            Assert.True(outline.Closed);
+            Assert.Equal(new[] { 0.0, 4.0, 4.0, 0.0 }, outline.Points.Cast<Vector2>().Select(p => p.x).ToArray());
+            Assert.Equal(new[] { 0.0, 0.0, 3.0, 3.0 }, outline.Points.Cast<Vector2>().Select(p => p.y).ToArray());
+        }
+
+        [Fact]
         public void AnUnknownEntityIsSkipped()
         {
             string unknown = "0\nWIPEOUT\n8\n0\n10\n3\n20\n3\n";

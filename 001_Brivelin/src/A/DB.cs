@@ -268,6 +268,7 @@ namespace A
                 Poly2 aP2 = new Poly2();
                 int nIndex = aP2.Points.Add(new Vector2(aPt1.X, aPt1.Y));
                 nIndex = aP2.Points.Add(new Vector2(aPt2.X, aPt2.Y));
+                nIndex = aP2.Points.Add(new Vector2(aPt4.X, aPt4.Y));
                 nIndex = aP2.Points.Add(new Vector2(aPt3.X, aPt3.Y));
 
                 if (aP2.IsValid == false) return;
