@@ -192,6 +192,7 @@ namespace Brivelin.Plugins.C1DxfDwg
 					// Anything other than OK cancels the import with nothing changed.
 					if( dlg.ShowDialog( Brivelin.CyCore.Application.MDIWindow ) != DialogResult.OK ) 
 					{
+						dlg.Dispose();
 						return;
 					}
 
@@ -226,6 +227,7 @@ namespace Brivelin.Plugins.C1DxfDwg
 							doc.ToolStack.Push( tool, true ) ;
 						}
 					}
+					dlg.Dispose();
 				}
 			}
 			catch( Exception E )
