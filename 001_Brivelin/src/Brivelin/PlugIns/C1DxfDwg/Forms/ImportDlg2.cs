@@ -63,6 +63,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
 
         private void OkButton_Click(object sender, EventArgs e)
         {
+            ViewScaleDlg viewScaleDlg = null;
             try
             {
                 // Without a loaded drawing nothing is imported, but the finally block still closes
@@ -77,7 +78,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
                 // A magnification of 1.0 measures the view at its full normal size; num receives
                 // the fit factor proposed to ViewScaleDlg.
                 ImportDlg2.ComputeViewSize(this.view, 1.0, this.cadViewer.Image.PureExtents.Width, this.cadViewer.Image.PureExtents.Height, out vector, out num);
-                ViewScaleDlg viewScaleDlg = new ViewScaleDlg(this.view, vector, this.cadViewer.Image, num);
+                viewScaleDlg = new ViewScaleDlg(this.view, vector, this.cadViewer.Image, num);
                 CyDialogData cyDialogData = (this.view.ViewMap.ViewFoil as BView2D).ViewProps;
                 View2DProperties view2DProperties = cyDialogData as View2DProperties;
                 if (view2DProperties != null)
@@ -108,6 +109,11 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
             {
                 // Runs on every path, including errors and cancellation, so the dialog always
                 // closes and disposes after OK is clicked.
+                if (viewScaleDlg != null)
+                {
+                    viewScaleDlg.Dispose();
+                }
+
                 this.Close();
                 this.Dispose(true);
             }
