@@ -36,7 +36,10 @@ namespace Brivelin.AECPlus
 		{
 			// The source bitmap is scaled to a square of size by size pixels, so the aspect ratio
 			// is lost.
-			return new Bitmap (Load(name), size, size); //$NON-NLS-1
+			using (Bitmap source = Load(name))
+			{
+				return new Bitmap (source, size, size); //$NON-NLS-1
+			}
 		}
 
 
@@ -45,7 +48,10 @@ namespace Brivelin.AECPlus
 		/// </summary>
 		public static Bitmap LoadBitmap(string name, int x, int y) 
 		{
-			return new Bitmap(Load(name), x, y); //$NON-NLS-1
+			using (Bitmap source = Load(name))
+			{
+				return new Bitmap(source, x, y); //$NON-NLS-1
+			}
 		}
 
 

@@ -52,13 +52,19 @@ namespace Brivelin.PlugIns.PsiTherm3D
         public static Bitmap LoadBitmap(string name, int size)
         {
             // Scales the loaded image to a square of the given size. The intermediate bitmap is
-            // not disposed.
-            return new Bitmap(LoadBitmap(name), size, size);
+            // disposed here.
+            using (Bitmap source = LoadBitmap(name))
+            {
+                return new Bitmap(source, size, size);
+            }
         }
 
         public static Bitmap LoadBitmap(string name, int sizeX, int sizeY)
         {
-            return new Bitmap(LoadBitmap(name), sizeX, sizeY);
+            using (Bitmap source = LoadBitmap(name))
+            {
+                return new Bitmap(source, sizeX, sizeY);
+            }
         }
 
         /// <summary>

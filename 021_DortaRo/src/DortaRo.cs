@@ -288,7 +288,10 @@ namespace DortaRo
 			DortaRo.Initialize();
 			// The loaded image is scaled to a size x size square. For example, size 16 gives a
 			// 16x16 bitmap whatever the source aspect.
-			return new Bitmap(new Bitmap(typeof(DortaRo), "Res." + name), size, size);
+			using (Bitmap source = new Bitmap(typeof(DortaRo), "Res." + name))
+			{
+				return new Bitmap(source, size, size);
+			}
 		}
 		
 		/// <summary>
@@ -301,7 +304,10 @@ namespace DortaRo
 		public static Bitmap LoadBitmap(string name, int x, int y)
 		{
 			DortaRo.Initialize();
-			return new Bitmap(new Bitmap(typeof(DortaRo), "Res." + name), x, y);
+			using (Bitmap source = new Bitmap(typeof(DortaRo), "Res." + name))
+			{
+				return new Bitmap(source, x, y);
+			}
 		}
 		
 		/// <summary>

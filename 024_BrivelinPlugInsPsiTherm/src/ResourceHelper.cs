@@ -67,11 +67,17 @@ namespace Brivelin.PlugIns.PsiTherm
 		public static Bitmap LoadBitmap(string name, int size)
 		{
 			// The inner bitmap is only the source for scaling to a size by size square.
-			return new Bitmap(LoadBitmap(name), size, size);
+			using (Bitmap source = LoadBitmap(name))
+			{
+				return new Bitmap(source, size, size);
+			}
 		}
 		public static Bitmap LoadBitmap(string name, int sizeX, int sizeY)
 		{
-			return new Bitmap(LoadBitmap(name), sizeX, sizeY);
+			using (Bitmap source = LoadBitmap(name))
+			{
+				return new Bitmap(source, sizeX, sizeY);
+			}
 		}
 		/// <summary>
 		/// Never returns null: a missing resource or any lookup failure yields the key itself, so

@@ -33,19 +33,25 @@ namespace Brivelin.Plugins.C1DxfDwg
 
         /// <summary>
         /// Loads the embedded bitmap and stretches it to a size-by-size square; the intermediate
-        /// full-size bitmap is not disposed here.
+        /// full-size bitmap is disposed here.
         /// </summary>
         public static Bitmap LoadBitmap(string name, int size)
         {
-            return new Bitmap(new Bitmap(typeof(C1DxfDwg), C.L(1142) + name), size, size);
+            using (Bitmap source = new Bitmap(typeof(C1DxfDwg), C.L(1142) + name))
+            {
+                return new Bitmap(source, size, size);
+            }
         }
 
         public static Bitmap LoadBitmap(string name, int sizeX, int sizeY)
         {
-            return new Bitmap(new Bitmap(typeof(C1DxfDwg), C.L(1142) + name),
-                sizeX,
-                sizeY
-            );
+            using (Bitmap source = new Bitmap(typeof(C1DxfDwg), C.L(1142) + name))
+            {
+                return new Bitmap(source,
+                    sizeX,
+                    sizeY
+                );
+            }
         }
 
         /// <summary>
