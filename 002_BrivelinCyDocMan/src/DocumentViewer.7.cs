@@ -66,6 +66,10 @@ namespace Brivelin.CyDocMan
                         {
                             ((Infragistics.Win.UltraWinToolbars.ToolPropsBase)tool.SharedProps).AppearancesSmall.Appearance.Cursor = System.Windows.Forms.Cursors.No;
                         }
+                        else if (((Infragistics.Win.UltraWinToolbars.ToolPropsBase)tool.SharedProps).AppearancesSmall.Appearance.Cursor == System.Windows.Forms.Cursors.No)
+                        {
+                            ((Infragistics.Win.UltraWinToolbars.ToolPropsBase)tool.SharedProps).AppearancesSmall.Appearance.Cursor = null;
+                        }
                     }
                     else
                     {
