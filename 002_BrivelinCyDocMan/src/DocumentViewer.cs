@@ -144,6 +144,17 @@ namespace Brivelin.CyDocMan
 				{
 					components.Dispose();
 				}
+
+				// Unregister document and view events
+				Application.DocManager.DocumentLoading -= RaiseDocumentLoading;
+				Application.DocManager.DocumentLoaded -= RaiseDocumentLoaded;
+				Application.DocManager.DocumentCreated -= RaiseDocumentCreated;
+				Application.DocManager.DocumentClosed -= RaiseDocumentClosed;
+				Application.DocManager.ViewCreated -= RaiseViewCreated;
+				Application.DocManager.ActiveDocumentChanged -= RaiseActiveDocumentChanged;
+				Application.DocManager.ActiveViewChanged -= RaiseActiveViewChanged;
+				Application.DocManager.ViewClosed -= RaiseViewClosed;
+				Application.DocManager.ViewVisibilityChanged -= RaiseViewVisibilityChanged;
 			}
 
 			base.Dispose(disposing);
@@ -335,8 +346,8 @@ namespace Brivelin.CyDocMan
 
 							// Reset control nodes to correct state.
 							UpdateDocumentNode(SenderL);
-							allowUpdateCheckState = false;
 						}
+						allowUpdateCheckState = false;
 					}
 				}
 				// Change building type case.
@@ -852,10 +863,9 @@ namespace Brivelin.CyDocMan
 				else // Default "BookName - ViewName" case (Book name should be parent node's name).
 				{
 					newViewName = e.TreeNode.Text.Substring(separatorIndex + Document.docNameViewNameSeperator.Length);
-					// Removes the separator and one more character before it, so for "Book - Plan"
-					// with a " - " separator the document name becomes "Book" and not "Book ". A
-					// one-character separator would cut off the last letter of the book name.
-					DocumentL.DocumentName = e.TreeNode.Text.Substring(0, separatorIndex - 1);
+					// Keeps the text before the separator, so for "Book - Plan" with a " - "
+					// separator the document name becomes "Book".
+					DocumentL.DocumentName = e.TreeNode.Text.Substring(0, separatorIndex);
 				}
 
 				BViewL.ViewName = newViewName;
