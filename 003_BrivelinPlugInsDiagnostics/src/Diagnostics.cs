@@ -240,7 +240,10 @@ namespace Brivelin.PlugIns.Diagnostics
             try
             {
                 // Modal; the click returns only after the dialog closes. The result is not read.
-                DialogResult DialogResult = new LogfileDialog().ShowDialog(CyCore.Application.MDIWindow);
+                using (LogfileDialog dialog = new LogfileDialog())
+                {
+                    DialogResult DialogResult = dialog.ShowDialog(CyCore.Application.MDIWindow);
+                }
             }
             catch (Exception e)
             {
@@ -253,7 +256,10 @@ namespace Brivelin.PlugIns.Diagnostics
         {
             try
             {
-                DialogResult DialogResult = new HardwareDialog().ShowDialog(CyCore.Application.MDIWindow);
+                using (HardwareDialog dialog = new HardwareDialog())
+                {
+                    DialogResult DialogResult = dialog.ShowDialog(CyCore.Application.MDIWindow);
+                }
             }
             catch (Exception e)
             {
@@ -269,7 +275,10 @@ namespace Brivelin.PlugIns.Diagnostics
         {
             try
             {
-                DialogResult DialogResult = new TestDialog().ShowDialog(CyCore.Application.MDIWindow);
+                using (TestDialog dialog = new TestDialog())
+                {
+                    DialogResult DialogResult = dialog.ShowDialog(CyCore.Application.MDIWindow);
+                }
             }
             catch (Exception e)
             {
@@ -285,8 +294,10 @@ namespace Brivelin.PlugIns.Diagnostics
         {
             try
             {
-                ToolShowTest sub = new ToolShowTest();
-                DialogResult result = sub.ShowDialog(CyCore.Application.MDIWindow);
+                using (ToolShowTest sub = new ToolShowTest())
+                {
+                    DialogResult result = sub.ShowDialog(CyCore.Application.MDIWindow);
+                }
             }
             catch (Exception e)
             {
