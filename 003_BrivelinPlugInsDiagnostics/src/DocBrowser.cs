@@ -212,7 +212,7 @@ namespace Brivelin.PlugIns.Diagnostics
 							}
 							foreach( BApartment ap in bu.Apartments )
 							{
-								UltraTreeNode ntAp = ntBu.Nodes.Add( ntDoc.Key + "{}" + ap.ObjectGuid, ap.Props.ObjectName );
+								UltraTreeNode ntAp = ntBu.Nodes.Add( ntBu.Key + "{}" + ap.ObjectGuid, ap.Props.ObjectName );
 								ntAp.Tag = ap;
 							}
 						}
