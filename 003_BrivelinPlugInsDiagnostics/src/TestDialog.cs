@@ -413,6 +413,7 @@ namespace Brivelin.PlugIns.Diagnostics
 
             if (dlg.ShowDialog() != DialogResult.OK)
             {
+                dlg.Dispose();
                 return;
             }
 
@@ -438,6 +439,8 @@ namespace Brivelin.PlugIns.Diagnostics
                     }
                 }
             }
+
+            dlg.Dispose();
 
             DialogResult dlgResult = MessageBox.Show(String.Format("Paneling wall thickness modified for {0} walls in the document.", nModified),
                 "OPERATION COMPLETE",
