@@ -109,11 +109,11 @@ namespace Brivelin.PlugIns.Diagnostics
                         users.Add(material);
                     }
                 }
-                // Checked separately from the base texture, so a material using the texture both
-                // ways is added twice.
+                // Checked separately from the base texture; a material using the texture both
+                // ways is added only once.
                 if (material.HasNormalMap)
                 {
-                    if (material.NormalMap == texture)
+                    if (material.NormalMap == texture && !(material.HasTexture && material.BaseTexture == texture))
                     {
                         users.Add(material);
                     }
