@@ -271,7 +271,7 @@ public class FillPropertiesCtrl : UserControl {
     // Re-entrancy guard: writing control values in the load branch raises
     // ValueChanged/ColorChanged, which would call back into this method and write half-loaded
     // control values over the properties. While isUpdating is set those nested calls return
-    // NoOperation. If a step below throws, the flag stays set and later edits are ignored.
+    // NoOperation. If a step below throws, the flag is still cleared so later edits are handled.
     if (this.isUpdating) {
       return UpdateDialogDataResult.NoOperation;
     }
@@ -283,6 +283,7 @@ public class FillPropertiesCtrl : UserControl {
 
     this.isUpdating = true;
     UpdateDialogDataResult result;
+    try {
     if (updateProperties) {
       // The option values are the FillStyle numbers set as DataValue in InitializeComponent (0 to
       // 4 and 6), so a value without a FillStyle member would be cast through unchecked.
@@ -320,7 +321,9 @@ public class FillPropertiesCtrl : UserControl {
     }
 
     this.UpdateControlStates();
-    this.isUpdating = false;
+    } finally {
+      this.isUpdating = false;
+    }
     return result;
   }
 
