@@ -59,11 +59,11 @@ namespace Brivelin.CyGUI.Base
         /// Controls the way the window is closed for all childs using this base class.
         /// Objects with AutoHide property just get hidden when closed by user.
         /// </summary>		
-        private void cyMDIChild_Closing(object sender, System.ComponentModel.CancelEventArgs e)
+        private void cyMDIChild_Closing(object sender, FormClosingEventArgs e)
         {
-            // When autoHide is set, every close is cancelled, including one raised as the parent
-            // frame closes. The form is only hidden, so it keeps its state and can be shown again.
-            if (autoHide)
+            // When autoHide is set, a close by the user is cancelled; closes raised as the parent
+            // frame or the application closes go through. The form is only hidden, so it keeps its state and can be shown again.
+            if (autoHide && e.CloseReason == CloseReason.UserClosing)
             {
                 e.Cancel = true;	// Cancel the close event
                 this.Visible = false;
@@ -97,7 +97,7 @@ namespace Brivelin.CyGUI.Base
             this.RightToLeft = ((System.Windows.Forms.RightToLeft)(resources.GetObject("$this.RightToLeft")));
             this.StartPosition = ((System.Windows.Forms.FormStartPosition)(resources.GetObject("$this.StartPosition")));
             this.Text = resources.GetString("$this.Text");
-            this.Closing += new System.ComponentModel.CancelEventHandler(this.cyMDIChild_Closing);
+            this.FormClosing += new System.Windows.Forms.FormClosingEventHandler(this.cyMDIChild_Closing);
         }
         #endregion
     }
