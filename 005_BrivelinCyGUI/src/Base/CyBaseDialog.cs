@@ -490,10 +490,10 @@ namespace Brivelin.CyGUI.Base
 			if (this.Visible)
 			{
 				OnUpdateDialog(new CyDialogUpdateEventArgs());
-				// CenterToDialogBox runs before CenterToScreen, so the screen centering is applied
+				// CenterToScreen runs before CenterToDialogBox, so the dialog-box centering is applied
 				// last.
-				CenterToDialogBox();
 				CenterToScreen();
+				CenterToDialogBox();
 			}
 		}
 
@@ -1248,11 +1248,15 @@ namespace Brivelin.CyGUI.Base
 		/// </summary>
 		protected override void Dispose( bool disposing )
 		{
-			// Only components in the designer container are disposed here. The tooltip and the
+			// Components in the designer container and the tooltip are disposed here. The tooltip and the
 			// dynamic buttons are not part of that container.
 			if( disposing && components != null )
 			{
 				components.Dispose();
+			}
+			if( disposing && tips != null )
+			{
+				tips.Dispose();
 			}
 			base.Dispose( disposing );
 		}
