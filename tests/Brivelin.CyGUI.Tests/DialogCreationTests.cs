@@ -1,3 +1,4 @@
+using System.Windows.Forms;
 using Brivelin.CyGUI.Base;
 using Xunit;
 
@@ -24,6 +25,24 @@ namespace Brivelin.CyGUI.Tests
                     Assert.Same(second, dialog.PageContainer.SelectedPageNode);
                     Assert.Equal(2, dialog.PageContainer.PageNodes.Count);
                 }
+            }
+        }
+
+        private class ObjectWithoutData : CyDialogObject { }
+
+        [Fact]
+        public void ADialogOnAnObjectWithoutDataClosesWithOk()
+        {
+            using (var dialog = new CyDialog())
+            using (var user = new Timer { Interval = 50 })
+            {
+                user.Tick += delegate
+                {
+                    if (dialog.Visible)
+                        dialog.DialogResult = DialogResult.OK;
+                };
+                user.Start();
+                Assert.Equal(DialogResult.OK, dialog.ShowDialog(null, new ObjectWithoutData()));
             }
         }
     }

@@ -601,7 +601,7 @@ namespace Brivelin.CyGUI.Base
 				m_dialogData.UpdateDialogUI -= new CyUpdateDialogEventHandler(OnUpdateDialogUI);
 			}
 
-			if (dialogObject != null && result == DialogResult.OK)
+			if (dialogObject != null && m_dialogData != null && result == DialogResult.OK)
 			{
 				// Ends with FinalizeUpdate and the flag InitializeUpdate returned, so persistence
 				// is resumed in the same state it had.
