@@ -431,12 +431,20 @@ namespace Brivelin.CyGUI.Base
 						break;
 				}
 
-				retv = dialog.ShowDialog(owner, this);
+				try
+				{
+					retv = dialog.ShowDialog(owner, this);
+				}
+				finally
+				{
+					dialog.Dispose();
+				}
 			} else if (DialogType != null)
 			{	// Single dialog.
 				// DialogType must be a CyDialog subclass with a public parameterless constructor.
 				// Otherwise the cast or the activator throws.
-				retv = ((CyDialog)Activator.CreateInstance(this.DialogType)).ShowDialog(owner, this);
+				using (CyDialog singleDialog = (CyDialog)Activator.CreateInstance(this.DialogType))
+					retv = singleDialog.ShowDialog(owner, this);
 			}
 			else
 			{	// No dialog.
