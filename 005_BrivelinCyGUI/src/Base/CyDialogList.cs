@@ -353,9 +353,8 @@ namespace Brivelin.CyGUI.Base
 			}
 			
 
-			// The item goes in at pageNode.Index, not listIndex, so an Index of -1 is passed
-			// through unchanged.
-			items.Insert(pageNode.Index, item);
+			// The item goes in at listIndex, so an Index of -1 places it at the end.
+			items.Insert(listIndex, item);
 			pageNode.CListNode = item;
 
 			// The table maps list items to nodes; SelectedPageNode and GetPageNodeAt depend on
