@@ -178,7 +178,10 @@ namespace Brivelin.CyGUI.Base {
 				autoNavigate = value;
 				if (!value) {
 					ImageList = null;
-					UpdateNodeImages();
+					foreach( UltraTreeNode childNode in tree.Nodes ) {
+						UpdateNodeImages( childNode );
+						UpdateNodeImagesForSiblings( childNode );
+					}
 				} else {
 					if (SelectedPageNode != null) CollapseSibling(SelectedPageNode.CTreeNode);
 					UpdateNodeImages();
