@@ -78,8 +78,8 @@ namespace Brivelin.CyGUI.Base
         protected CyFormProps(SerializationInfo info, StreamingContext context)
         {
             // Any missing or mistyped member before visible stops reading at that point. The
-            // fields read so far keep their values, the rest stay at zero, and the error is only
-            // logged, not thrown.
+            // fields read so far keep their values, the rest stay at zero, the window is treated
+            // as visible, and the error is only logged, not thrown.
             try
             {
                 this.formNormalLeft = info.GetInt32("formNormalLeft");
@@ -104,6 +104,7 @@ namespace Brivelin.CyGUI.Base
             catch (Exception exc)
             {
                 Logging.Log(this, "Error deserializing member.", exc, LoggingType.Error);
+                this.visible = true;
             }
         }
         /// <summary>
