@@ -69,7 +69,9 @@ namespace Brivelin.CyGUI.Base {
             e.Graphics.FillRectangle(backgroundBrush, 0, 0, Width, Height);
 
             // Draw the text
-            e.Graphics.DrawString(Text, Font, new SolidBrush(ForeColor), textRectangle);
+            using (SolidBrush textBrush = new SolidBrush(ForeColor)) {
+                e.Graphics.DrawString(Text, Font, textBrush, textRectangle);
+            }
         }
 
         /// <summary>
@@ -89,8 +91,8 @@ namespace Brivelin.CyGUI.Base {
         // Change control when new text supplied
         protected override void OnTextChanged(EventArgs e) {
             // Repainting at once rather than waiting for the next paint message shows new text
-            // immediately; base.OnTextChanged is not called, so TextChanged subscribers are not
-            // raised.
+            // immediately; base.OnTextChanged is called so TextChanged subscribers are raised.
+            base.OnTextChanged(e);
             Invalidate(ClientRectangle, false);
             Update();
         }
