@@ -469,15 +469,11 @@ namespace Brivelin.CyGUI.Base {
         }
 
         /// <summary>
-        /// ExpandAll and CollapseAll also change every descendant tree node, not just this one.
+        /// Only this tree node is changed; descendant tree nodes keep their own expanded state.
         /// </summary>
         protected void SyncTreeExpanded() {
             if (treeNode != null) {
-                if (Expanded == true) {
-                    treeNode.ExpandAll();
-                } else {
-                    treeNode.CollapseAll();
-                }
+                treeNode.Expanded = Expanded;
             }
         }        
         #endregion
