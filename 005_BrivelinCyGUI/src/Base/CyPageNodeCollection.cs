@@ -67,13 +67,13 @@ namespace Brivelin.CyGUI.Base {
 
         /// <summary>
         /// Matches by page type, not instance, so any page of the same class counts; a node with no
-        /// page throws inside the loop and the method returns false.
+        /// page is skipped.
         /// </summary>
         public bool IsExist(CyDialogPage pageNode) {
             try {
                 Type targetType = pageNode.GetType();
                 foreach (CyPageNode cpn in pages) {
-                    if (cpn.DialogPage.GetType() == targetType) {
+                    if (cpn.DialogPage != null && cpn.DialogPage.GetType() == targetType) {
                         return true;
                     }
                 }
