@@ -300,8 +300,8 @@ namespace Brivelin.CyGUI.Base {
                 FormProps = props;
                 formProps.Validate(clientRegion);
 
-                // reassign the values of props to the form
-                FormProps = props;
+                // reassign the validated values to the form
+                FormProps = formProps;
             } else {
                 // only use the initial properties if saving to the user
                 // config is not desired
