@@ -61,7 +61,7 @@ namespace Brivelin.CyGUI.Base
 			{
 				if (HorizontalScroll != null)
 				{
-					uint wParam = (uint)m.WParam.ToInt32();
+					uint wParam = (uint)m.WParam.ToInt64();
 					User32Api.SCROLLINFO info = new User32Api.SCROLLINFO();
 					info.cbSize = (short)Marshal.SizeOf(info);
 					// 31 sets all five SIF flags: range, page, position, track position and
@@ -79,7 +79,7 @@ namespace Brivelin.CyGUI.Base
 			{
 				if (VerticalScroll != null)
 				{
-					uint wParam = (uint)m.WParam.ToInt32();
+					uint wParam = (uint)m.WParam.ToInt64();
 					User32Api.SCROLLINFO info = new User32Api.SCROLLINFO();
 					info.cbSize = (short)Marshal.SizeOf(info);
 					info.fMask = 31;
