@@ -760,10 +760,10 @@ namespace Brivelin.CyGUI.Base
 		{
 			get
 			{
-				// The check uses "> 0", so page 0 always uses the configured help file and help
-				// page. A page that is not a help provider falls back to its type's full name as
+				// The check uses ">= 0", so every page, page 0 included, may supply its own help
+				// file and help page. A page that is not a help provider falls back to its type's full name as
 				// the help page.
-				if ((this.currPageIndex > 0) && (this.currPageIndex < this.wizardPages.Count))
+				if ((this.currPageIndex >= 0) && (this.currPageIndex < this.wizardPages.Count))
 				{
 					ICyDialogHelpProvider helpProvider = this.wizardPages[this.currPageIndex] as ICyDialogHelpProvider;
 					if (helpProvider != null)
@@ -778,7 +778,7 @@ namespace Brivelin.CyGUI.Base
 		{
 			get
 			{
-				if ((this.currPageIndex > 0) && (this.currPageIndex < this.wizardPages.Count))
+				if ((this.currPageIndex >= 0) && (this.currPageIndex < this.wizardPages.Count))
 				{
 					ICyDialogHelpProvider helpProvider = this.wizardPages[this.currPageIndex] as ICyDialogHelpProvider;
 					if (helpProvider == null)
