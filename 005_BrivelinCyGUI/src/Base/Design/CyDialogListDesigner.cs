@@ -237,6 +237,8 @@ namespace Brivelin.CyGUI.Base.Design
 							mouseDown = false;
 							dragged = false;
 							task = null;
+							if (target != null)
+								DropHilite(target, false);
 							target = null;
 							base.WndProc(ref m);
 							break;
@@ -335,6 +337,8 @@ namespace Brivelin.CyGUI.Base.Design
 				RaiseComponentChanging(TypeDescriptor.GetProperties(typeof(CyDialogList))["PageNodes"]);
 				RaiseComponentChanged(TypeDescriptor.GetProperties(typeof(CyDialogList))["PageNodes"], null, null);
 			}
+			if (dropHilite != null)
+				DropHilite(dropHilite, false);
 			dropHilite = null;		// Reset drag hilite.
 		}
 
