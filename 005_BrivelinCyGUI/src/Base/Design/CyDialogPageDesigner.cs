@@ -23,6 +23,16 @@ namespace Brivelin.CyGUI.Base.Design
       fencePen.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash;
     }
 
+    protected override void Dispose(bool disposing)
+    {
+      if (disposing && fencePen != null)
+      {
+        fencePen.Dispose();
+        fencePen = null;
+      }
+      base.Dispose(disposing);
+    }
+
     public override SelectionRules SelectionRules
     {
       get
