@@ -110,6 +110,13 @@ namespace Brivelin.CyGUI.Base.Design
 			_selectedValue = -1;
 			_svc.DropDownControl(_panel);
 
+			if (_panel != null)
+			{
+				_panel.ItemClick -= new CyImageListPanelEventHandler(this.OnItemClicked);
+				_panel.Dispose();
+				_panel = null;
+			}
+
 			return (_selectedValue != -1) ? ((int)_selectedValue) : ((int)value);
 		}
 
