@@ -809,7 +809,8 @@ namespace Brivelin.CyGUI.Controls.ColorSelection
 			{
 				if (this.kownColorsListBox.SelectedItem != null)
 				{
-					ColorDialog aColorDialog = new ColorDialog();
+					using (ColorDialog aColorDialog = new ColorDialog())
+					{
 					aColorDialog.Color = (Color)this.kownColorsListBox.SelectedItem;
 
 					if (aColorDialog.ShowDialog() == DialogResult.OK)
@@ -823,6 +824,7 @@ namespace Brivelin.CyGUI.Controls.ColorSelection
 						this.kownColorsListBox.Items[this.kownColorsListBox.SelectedIndex] = aColorDialog.Color;
 						this.kownColorsListBox.SelectedItem = this.kownColorsListBox.Items[this.kownColorsListBox.SelectedIndex];
 						this.kownColorsListBox.Invalidate();
+					}
 					}
 				}
 			}
