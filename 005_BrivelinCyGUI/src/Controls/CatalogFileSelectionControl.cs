@@ -25,7 +25,7 @@ namespace Brivelin.CyGUI.Controls
 		private Infragistics.Win.UltraWinEditors.UltraCheckEditor chkUseObjectSize;
  		private System.Windows.Forms.Label lblSelectAnImage;
  		private System.ComponentModel.IContainer components;
- 		private bool allowUseObjectSizeChange = true;
+ 		private bool allowUseObjectSizeChange = false;
 
  		public CatalogFileSelectionControl()
 			{
@@ -131,7 +131,7 @@ namespace Brivelin.CyGUI.Controls
 			if (allowUseObjectSizeChange)
 				m_CatalogCategoryListView.Height = chkUseObjectSize.Top - m_CatalogCategoryListView.Top - 4;
 			else
-				m_CatalogCategoryListView.Height = Bottom - m_CatalogCategoryListView.Top - 4;
+				m_CatalogCategoryListView.Height = Height - m_CatalogCategoryListView.Top - 4;
 			m_CatalogCategoryListView.Width = Width - m_CatalogCategoryListView.Left - 4;
 			chkUseObjectSize.Visible = allowUseObjectSizeChange;
 
