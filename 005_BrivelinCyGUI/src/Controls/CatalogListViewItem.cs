@@ -128,7 +128,7 @@ namespace Brivelin.CyGUI.Controls
       // this item and must not be used after it is replaced.
       set
       {
-        if (previewImage != null)
+        if (previewImage != null && !ReferenceEquals(previewImage, value))
         {
           previewImage.Dispose();
         }
