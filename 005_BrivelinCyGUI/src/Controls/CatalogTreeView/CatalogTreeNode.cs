@@ -152,9 +152,9 @@ namespace Brivelin.CyGUI.Controls.CatalogTreeView
 		/// </summary>
 		public override int GetHashCode()
 		{
-			// The hash uses the same four fields as Equals. It throws if PreviewDescription or
-			// RootDirectory has been set to null, though Equals still works then.
-			return _previewDescription.GetHashCode() ^ _rootDirectory.GetHashCode()
+			// The hash uses the same four fields as Equals. A null string field contributes
+			// zero to the hash.
+			return (_previewDescription == null ? 0 : _previewDescription.GetHashCode()) ^ (_rootDirectory == null ? 0 : _rootDirectory.GetHashCode())
 				 ^ _nodeType.GetHashCode() ^ (_previewImagePath == null ? 0 : _previewImagePath.GetHashCode());
 		}
 		
