@@ -26,8 +26,7 @@ namespace Brivelin.CyGUI.Controls.CatalogTreeView
 		/// </summary>
 		public CatalogTreeView()
 		{
-			// This constructor never calls InitializeComponent, so ilTreeIcons is still null here
-			// and the tree starts with no image list.
+			InitializeComponent();
 			this.ImageList = ilTreeIcons;
 		}
 
@@ -120,11 +119,12 @@ namespace Brivelin.CyGUI.Controls.CatalogTreeView
 					if (theParentNode.Nodes.Count > 0)
 						theParentNode.Nodes.Clear();
                     
-					// Unlike ShowNodeList, null entries are not skipped here, and AddTreeNodes
+					// As in ShowNodeList, null entries are skipped, since AddTreeNodes
 					// throws on a null node.
 					foreach (CatalogTreeNode currentNode in theArrayList)
 					{
-						AddTreeNodes(currentNode, theParentNode);
+						if (currentNode != null)
+							AddTreeNodes(currentNode, theParentNode);
 					}
 					// Sort reorders the whole tree, not only the children of theParentNode.
 					if (Sorted)
