@@ -41,13 +41,13 @@ namespace Brivelin.CyGUI.Controls
         // link data shows a message instead.
         if (href.StartsWith("file://") || href.StartsWith("http://"))
         {
-          Process showProcess = Process.Start(href);
+          using (Process showProcess = Process.Start(href)) { }
           return;
         }
       }
 
       MessageBox.Show(
-        string.Format("No process registered for:{0}{1}",
+        string.Format("No process registered for:{1}{2}",
         ResourceHelper.GetString("WindowsControlsFileProcessesSubkeySettings"),
         System.Environment.NewLine, href));
     }
