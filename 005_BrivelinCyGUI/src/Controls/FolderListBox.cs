@@ -188,9 +188,9 @@ namespace Brivelin.CyGUI.Controls
 				ucPathListBox.Sorted = value;
 				if (ucPathListBox.Sorted)
 				{
-					// Sets the field only, so the MoveUp and MoveDown flags and their buttons stay
-					// as they were when sorting is switched on.
-					allowItemMove = false;
+					// Goes through AllowItemMove, so the MoveUp and MoveDown flags and their
+					// buttons are removed when sorting is switched on.
+					this.AllowItemMove = false;
 				}
             }
         }
@@ -309,10 +309,25 @@ namespace Brivelin.CyGUI.Controls
                 if (this.ucPathBrowserDialog.ShowDialog() == DialogResult.OK)
                 {
                     PathListItem item = new PathListItem(this.ucPathBrowserDialog.SelectedPath);
-                    // AllowDuplicates is not checked here, so the same folder can be added more
-                    // than once.
-                    int index = this.ucPathListBox.Items.Add(item);
-                    this.FirePathListChanged(new FolderListBoxEventArgs(FolderListBoxAction.ItemAdded, item));
+                    // When AllowDuplicates is false, a folder already in the list is not added again.
+                    bool duplicate = false;
+                    if (!this.allowDuplicates)
+                    {
+                        foreach (object existing in this.ucPathListBox.Items)
+                        {
+                            PathListItem existingItem = existing as PathListItem;
+                            if (existingItem != null && String.Compare(existingItem.Path, item.Path, true) == 0)
+                            {
+                                duplicate = true;
+                                break;
+                            }
+                        }
+                    }
+                    if (!duplicate)
+                    {
+                        int index = this.ucPathListBox.Items.Add(item);
+                        this.FirePathListChanged(new FolderListBoxEventArgs(FolderListBoxAction.ItemAdded, item));
+                    }
                 }
 
             }
@@ -658,6 +673,7 @@ namespace Brivelin.CyGUI.Controls
 			this.ucPathListBox.TabIndex = ((int)(resources.GetObject("ucPathListBox.TabIndex")));
 			this.ucPathListBox.Visible = ((bool)(resources.GetObject("ucPathListBox.Visible")));
 			this.ucPathListBox.DrawItem += new System.Windows.Forms.DrawItemEventHandler(this.ucPathListBox_DrawItem);
+			this.ucPathListBox.DoubleClick += new System.EventHandler(this.ucPathListBox_DoubleClick);
 			this.ucPathListBox.SelectedIndexChanged += new System.EventHandler(this.ucPathListBox_SelectedIndexChanged);
 			// 
 			// FolderListBox
