@@ -146,5 +146,18 @@ namespace Brivelin.CyGUI.Controls
             this.Name = "FolderPicker";
             this.ResumeLayout(false);
         }
+
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing)
+            {
+                this.toolTip.Dispose();
+                if (this.dialog != null)
+                {
+                    this.dialog.Dispose();
+                }
+            }
+            base.Dispose(disposing);
+        }
     }
 }
