@@ -89,7 +89,7 @@ namespace Brivelin.CyGUI.Controls
                 if ((e.State & DrawItemState.Selected) == DrawItemState.Selected)
                 {
                     // The selected row is drawn in light steel blue rather than the system
-                    // highlight. Each brush created here is never disposed.
+                    // highlight. Each brush created here is disposed after drawing.
                     brush = new HatchBrush((HatchStyle) this.Items[e.Index], Color.Black, Color.LightSteelBlue);
                 }
                 else
@@ -100,6 +100,7 @@ namespace Brivelin.CyGUI.Controls
                 if (brush != null)
                 {
                     e.Graphics.FillRectangle(brush, e.Bounds);
+                    brush.Dispose();
                 }
             }
             base.OnDrawItem(e);
