@@ -27,8 +27,9 @@ namespace Brivelin.CyGUI.Controls
             base.OnMeasureItem (e);
 
             // This is an exact type match, so subclasses of ImageComboBoxItem are measured and
-            // drawn as plain items. An item with a null Image throws here.
-            if (e.Index > -1 && this.Items[e.Index].GetType() == typeof(ImageComboBoxItem))
+            // drawn as plain items. An item with a null Image keeps the base height.
+            if (e.Index > -1 && this.Items[e.Index].GetType() == typeof(ImageComboBoxItem) &&
+                ((ImageComboBoxItem) this.Items[e.Index]).Image != null)
             {
                 // Make the height big enough to fit the text and image plus a little extra
                 e.ItemHeight = 2*m_vertSpace + (((ImageComboBoxItem) this.Items[e.Index]).Image).Height;
@@ -39,7 +40,8 @@ namespace Brivelin.CyGUI.Controls
         {
             e.DrawBackground();
 
-            if (e.Index > -1 && this.Items[e.Index].GetType() == typeof(ImageComboBoxItem))
+            if (e.Index > -1 && this.Items[e.Index].GetType() == typeof(ImageComboBoxItem) &&
+                ((ImageComboBoxItem) this.Items[e.Index]).Image != null)
             {
                 // Draw formatted combo item
                 Rectangle r = new Rectangle(e.Bounds.Location, e.Bounds.Size);
@@ -63,6 +65,14 @@ namespace Brivelin.CyGUI.Controls
                 // Draw the text
                 using(Brush textBrush = new SolidBrush(e.ForeColor))
                     e.Graphics.DrawString(((ImageComboBoxItem) this.Items[e.Index]).Text, e.Font, textBrush, r);
+            }
+            else if (e.Index > -1)
+            {
+                // Draw a plain item as text only
+                object item = this.Items[e.Index];
+                string text = item is ImageComboBoxItem ? ((ImageComboBoxItem) item).Text : this.GetItemText(item);
+                using(Brush textBrush = new SolidBrush(e.ForeColor))
+                    e.Graphics.DrawString(text, e.Font, textBrush, e.Bounds);
             }
 
             base.OnDrawItem(e);
