@@ -332,8 +332,8 @@ namespace Brivelin.CyGUI.Controls
 		private void InsertParagraph()
 		{
 			// The paragraph mark goes at the caret; any selected text is kept and the mark lands
-			// before it. At the end of the text AppendText is enough. Anywhere else the whole Text
-			// is rebuilt and reassigned.
+			// before it. At the end of the text AppendText is enough. Anywhere else the mark is
+			// inserted at the caret as selected text.
 			if (richTextBox.SelectionStart == richTextBox.Text.Length)
 				//No text is selected at the end of the text 
 				richTextBox.AppendText("¶");	//insert a paragraph symbol
@@ -341,10 +341,9 @@ namespace Brivelin.CyGUI.Controls
 			{
 				//A text is selected - > insert a paragraph symbol at the selected position
 				int selectedPos = richTextBox.SelectionStart;
-				string text1 = richTextBox.Text.Substring(0, selectedPos);
-				string text2 = richTextBox.Text.Substring(selectedPos, richTextBox.Text.Length-selectedPos);
-				richTextBox.Text = text1 + "¶" + text2;	//insert a paragraph symbol	
-				// Reassigning Text moves the caret, so it is set again here.
+				richTextBox.SelectionLength = 0;
+				richTextBox.SelectedText = "¶";	//insert a paragraph symbol	
+				// The caret is placed just after the inserted mark.
 				richTextBox.SelectionStart = selectedPos + 1;
 			}			
 		}
