@@ -63,6 +63,7 @@ namespace Brivelin.CyGUI.Controls
         /// </summary>
         protected override void OnTextChanged(EventArgs e)
         {
+            base.OnTextChanged(e);
             if(delayEvent)
                 return;
 
@@ -239,6 +240,7 @@ namespace Brivelin.CyGUI.Controls
         /// </summary>
         void ColorStrings(Color col)
         {
+            Boolean wasDelayed = delayEvent;
             delayEvent = true;
             foreach (var variable in DrawUtil.GlobalTextVariables)
             {
@@ -258,7 +260,7 @@ namespace Brivelin.CyGUI.Controls
                     index = m_LineCache.IndexOf(findString, index);
                 }
             }
-            delayEvent = false;
+            delayEvent = wasDelayed;
         }
 
         #endregion
