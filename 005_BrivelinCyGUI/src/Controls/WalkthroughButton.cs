@@ -231,6 +231,7 @@ namespace Brivelin.CyGUI.Controls
 				{
 					this.components.Dispose();
 				}
+				this.timer.Dispose();
 			}
 
 			base.Dispose(disposing);
@@ -245,9 +246,9 @@ namespace Brivelin.CyGUI.Controls
 			if (this.ProcessingDialogKey != null)
 				this.ProcessingDialogKey(this, new KeyEventArgs(keyData));
 
-			// Returning false tells Windows Forms the key was not handled, so normal dialog-key
-			// processing continues.
-			return false;
+			// The base implementation continues normal dialog-key processing, which hands the
+			// key on to the parent.
+			return base.ProcessDialogKey(keyData);
 		}
 		#endregion
 
