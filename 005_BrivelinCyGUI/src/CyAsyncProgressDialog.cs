@@ -19,12 +19,13 @@ namespace Brivelin.CyGUI
 		private int									currentBarHeight;
 		#endregion
 		/// <summary>
-		/// Skips StoreLayoutMetrics, so ShowBothBars false here sets the height from zero metrics.
+		/// Stores the layout metrics so that ShowBothBars sets the height from the designer size.
 		/// </summary>
 		public CyAsyncProgressDialog()
 		{
 			
 			InitializeComponent();
+			StoreLayoutMetrics();
 		}
 		public CyAsyncProgressDialog(IProgressDataProvider progressDataProvider)
 		{
