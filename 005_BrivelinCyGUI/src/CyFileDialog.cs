@@ -754,8 +754,8 @@ namespace Brivelin.CyGUI
                 string folderName = newFolderDlg.CurrentValue;
 
                 // strip not allowed chars from folder name
-                char[] invChars = Path.GetInvalidPathChars();
-                // Each invalid path character is replaced by an underscore, so "a|b" becomes
+                char[] invChars = Path.GetInvalidFileNameChars();
+                // Each invalid file name character is replaced by an underscore, so "a|b" becomes
                 // "a_b".
                 for(int i = 0; i < invChars.Length; i++)
                 {
@@ -787,7 +787,12 @@ namespace Brivelin.CyGUI
                                        "Cannot create folder",
                                        ex.Message,
                                        CyUtil.LoggingType.Error);
-                    // A failed creation is logged only, and the list is not refreshed.
+                    MessageBox.Show(this,
+                                    ex.Message,
+                                    ResourceHelper.GetString("CyFileDialog.Button.NewFolder.ToolTip"),
+                                    MessageBoxButtons.OK,
+                                    MessageBoxIcon.Error);
+                    // A failed creation is logged and reported, and the list is not refreshed.
                     return;
                 }
 				
