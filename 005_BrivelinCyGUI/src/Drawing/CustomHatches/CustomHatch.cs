@@ -345,6 +345,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
                     area.Transform(translate);
                     g.SetClip(area.GetBounds());
                 }
+                translate.Dispose();
                 
                 double ypos = g.ClipBounds.Top;
                 bool firstLine = true;
@@ -466,6 +467,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
                             System.Drawing.Drawing2D.Matrix translation = new System.Drawing.Drawing2D.Matrix();
                             translation.Translate(0, (float)(-chatchLine.DDistance * scale));
                             translation.TransformPoints(points);
+                            translation.Dispose();
                         }
                             
                         g.DrawLines(pen, points);
