@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 
 namespace Brivelin.CyGUI.Drawing.CustomHatches
 {
@@ -58,8 +59,8 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
                         if (cHatchCfgStd.Categories.Count > 0)
                         {
                             // The tree is cleared only when the standard store holds categories. A
-                            // user-only reload leaves the existing nodes in place, so repeating it
-                            // adds the user branch a second time.
+                            // user-only reload leaves the standard nodes in place and replaces the
+                            // user branch.
                             rootCategoryTreeNode.Nodes.Clear();
                             ReadCategoryFromConfig(cHatchCfgStd.Categories, rootCategoryTreeNode, false);
                         }
@@ -80,6 +81,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
                         if (cHatchCfgUser.Categories.Count > 0)
                         {
                             // Separate UserMenu from Standard Menus at the Beginning
+                            RemoveUserNodes();
                             ReadCategoryFromConfig(cHatchCfgUser.Categories, rootCategoryTreeNode, true);
                             // Nodes[0] is the user branch that was just inserted at the front. It
                             // is expanded together with all of its descendants.
@@ -91,6 +93,23 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
             catch (Exception exc)
             {
                 Brivelin.PrilaZo.Logging.Log(this, exc.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
+            }
+        }
+
+        private void RemoveUserNodes()
+        {
+            List<CHatchCategoryTreeNode> keptNodes = new List<CHatchCategoryTreeNode>();
+            foreach (CHatchCategoryTreeNode currentNode in rootCategoryTreeNode.Nodes)
+            {
+                if (!currentNode.IsUser)
+                {
+                    keptNodes.Add(currentNode);
+                }
+            }
+            rootCategoryTreeNode.Nodes.Clear();
+            foreach (CHatchCategoryTreeNode keptNode in keptNodes)
+            {
+                rootCategoryTreeNode.Nodes.Add(keptNode);
             }
         }
 
@@ -125,6 +144,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
         /// </summary>
         private void ReadCategoryFromConfig(Brivelin.PrilaZo.Configuration.CyConfigCategoryCollection cConfiguration, CHatchCategoryTreeNode CHatchCatTN, bool insert)
         {
+            int insertIndex = 0;
             foreach (Brivelin.PrilaZo.Configuration.CyConfigCategory currentCategory in cConfiguration)
             {
                 if (currentCategory.Options.Count > 0)
@@ -136,10 +156,10 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
                     CHatchCategoryTreeNode chatchCatTN = new CHatchCategoryTreeNode(currentCategory.ItemName, CHatchCatTN);
                     if (insert)
                     {
-                        // Inserting at the front puts top-level user categories in reverse of
-                        // their stored order. The caller passes false for deeper levels, so those
+                        // Inserting at the front keeps top-level user categories in their
+                        // stored order. The caller passes false for deeper levels, so those
                         // keep their order.
-                        CHatchCatTN.Nodes.Insert(0, chatchCatTN);
+                        CHatchCatTN.Nodes.Insert(insertIndex++, chatchCatTN);
                     }
                     else
                     {
@@ -224,6 +244,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
         {
             Brivelin.PrilaZo.Configuration.CyConfig cHatchCfgStd = null;
             Brivelin.PrilaZo.Configuration.CyConfig cHatchCfgUser = null;
+            bool rebuilt = false;
             try
             {
                 cHatchCfgStd = new Brivelin.PrilaZo.Configuration.CyConfig("Brivelin.CyGUI.CustomHatchStd", false, Brivelin.PrilaZo.Configuration.CyConfigStorageType.Resource);
@@ -248,6 +269,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
                 }
 
                 WriteCatToSource(cConfigurationUsr, cConfigurationStd, rootCategoryTreeNode);
+                rebuilt = true;
             }
             catch (Exception exc)
             {
@@ -258,7 +280,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
                 if (null != cHatchCfgStd)
                 {
                     cHatchCfgStd.SuppressPersistence = false;
-                    if (cHatchCfgStd.HasUnpersistedChanges)
+                    if (rebuilt && cHatchCfgStd.HasUnpersistedChanges)
                     {
                         bool persisted = cHatchCfgStd.PersistChanges();
                     }
@@ -266,7 +288,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
                 if (null != cHatchCfgUser)
                 {
                     cHatchCfgUser.SuppressPersistence = false;
-                    if (cHatchCfgUser.HasUnpersistedChanges)
+                    if (rebuilt && cHatchCfgUser.HasUnpersistedChanges)
                     {
                         cHatchCfgUser.PersistChanges();
                     }
