@@ -252,7 +252,12 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
 				if (_cHatchDesign != null)
 				{
 					// Lines fill H0 to H3 in order and slot 4 the template; with fewer lines the
-					// remaining controls keep their previous lines.
+					// remaining controls are cleared.
+					this.crtl_H0.CHatchLine = null;
+					this.crtl_H1.CHatchLine = null;
+					this.crtl_H2.CHatchLine = null;
+					this.crtl_H3.CHatchLine = null;
+					this.crtlTemplate.CHatchLine = null;
 					if (_cHatchDesign.CHatchLineList.Count < 1) return;
 					if (_cHatchDesign.CHatchLineList.Count > 0) this.crtl_H0.CHatchLine = _cHatchDesign.CHatchLineList[0];
 					if (_cHatchDesign.CHatchLineList.Count > 1) this.crtl_H1.CHatchLine = _cHatchDesign.CHatchLineList[1];
