@@ -88,6 +88,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
 				{
 					return;
 				}
+				DisposeNodeImages(hatchTree.Nodes);
 				hatchTree.Nodes.Clear();
 				// The tree mirrors the database: each node's Tag holds the CHDirectory or
 				// CustomHatch it shows, and every handler below goes through Tag to change both
@@ -168,7 +169,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
 						}
 						deleteDirectoryButton.Enabled = false;
 						renameDirectoryButton.Enabled = false;
-						addDirectoryButton.Enabled = canEdit;
+						addDirectoryButton.Enabled = false;
 						addHatchButton.Enabled = false;
 						deleteHatchButton.Enabled = canEdit;
 						editHatchButton.Enabled = canEdit;
@@ -757,13 +758,32 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
 			{
 				// 60x40 preview. The bitmap is attached before drawing, so a drawing failure still
 				// leaves a blank image on the node.
+				global::System.Drawing.Image oldImage = node.Override.NodeAppearance.Image as global::System.Drawing.Image;
 				global::System.Drawing.Bitmap bitmap = new global::System.Drawing.Bitmap(60, 40);
 				node.Override.NodeAppearance.Image = bitmap;
+				if (oldImage != null)
+				{
+					oldImage.Dispose();
+				}
 				hatch.DrawCustomHatch(bitmap, null);
 			}
 			catch (Exception value)
 			{
 				Logging.Log(null, value.StackTrace, LoggingType.Error);
+			}
+		}
+
+		private static void DisposeNodeImages(global::System.Collections.IEnumerable nodes)
+		{
+			foreach (UltraTreeNode node in nodes)
+			{
+				DisposeNodeImages(node.Nodes);
+				global::System.Drawing.Image image = node.Override.NodeAppearance.Image as global::System.Drawing.Image;
+				if (image != null)
+				{
+					node.Override.NodeAppearance.Image = null;
+					image.Dispose();
+				}
 			}
 		}
 
