@@ -157,17 +157,17 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
 
 		protected virtual void FireCustomHatchChanged(EventArgs args)
 		{
-			// Adding to the used history and rebuilding the list happens only when someone has
-			// subscribed to CustomHatchChanged.
+			// Adding to the used history and rebuilding the list happens whether or not anyone
+			// has subscribed to CustomHatchChanged.
 			if (CustomHatchChanged != null)
 			{
 				CustomHatchChanged(this, args);
+			}
 
-				if (CHatch != null)
-				{
-					DrawUtil.UsedCustomHatches.AddCustomHatchName(CHatch.HatchID);
-					BuildHistoryListDropDownBox();
-				}
+			if (CHatch != null)
+			{
+				DrawUtil.UsedCustomHatches.AddCustomHatchName(CHatch.HatchID);
+				BuildHistoryListDropDownBox();
 			}
 		} // End of method 'FireCustomHatchChanged'
 
@@ -256,8 +256,8 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
 			int totalNodes = 0;
 			foreach (UltraTreeNode newNode in inode.Nodes)
 			{
-				// Add the subnodes itself
-				totalNodes += newNode.Nodes.Count;
+				// Add the subnode itself
+				totalNodes += 1;
 
 				// Recursively add sub subnodes
 				totalNodes += SubNodeCount(newNode);
@@ -391,6 +391,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
 						/// the original item gets changed if the user plays around with
 						/// hue, transparency, etc.
 						m_customHatchesList[m_indexOfHatch] = meHatch;
+						m_previousSelectedNode = null;
 						textName.Text = meHatch.Name;
 						popHistory.Close();
 
@@ -579,10 +580,10 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
 
 				/// Added the extra menu options at the end of history only if //
 				/// we added anything first on the first position of the list. //
-				if (searchList.Count > 1)
+				if (searchList.Count > 0)
 				{
-					String seperator =
-						"CustomHatch.Selector.008: Separator: The separator between the list of used custom hatches and process ReSet or Clear commands.";
+					String seperator = ResourceHelper.GetString(
+						"CustomHatch.Selector.008: Separator: The separator between the list of used custom hatches and process ReSet or Clear commands.");
 					m_historyListBox.Items.Add(seperator);
 
 					/// The Reset Menu Item //
@@ -763,7 +764,12 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
 			{
 				// A new bitmap sized to the current picture box is made each time, so a resized
 				// preview is drawn at its new size.
+				Image oldImage = pictPreview.Image as Image;
 				pictPreview.Image = new Bitmap(pictPreview.Width, pictPreview.Height);
+				if (oldImage != null)
+				{
+					oldImage.Dispose();
+				}
 				CHatch.DrawCustomHatch(pictPreview.Image as Bitmap, null);
 			}
 			catch (Exception ex)
