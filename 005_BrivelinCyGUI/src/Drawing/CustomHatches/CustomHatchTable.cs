@@ -28,15 +28,15 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
         }
 
         /// <summary>
-        /// Shares the templates object with the source instead of copying it, so edits to the
-        /// templates of the clone also show in the original.
+        /// Copies the templates object of the source, so edits to the templates of the clone
+        /// do not show in the original.
         /// </summary>
         private CustomHatchTable(CustomHatchTable source)
         {
             try
             {
                 this.groupName = source.groupName;
-                this.templates = source.templates;
+                this.templates = (CustomHatchTemplates)source.templates.Clone();
 
                 if (childTables == null)
                 {
@@ -113,14 +113,15 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
                 CyDialogDefaultsEventArgs templatesArgs = new CyDialogDefaultsEventArgs();
                 templatesArgs.ConfigCategory = config.Categories[A.KQ.L(22101)];
 
+                bool result = true;
                 if (templatesArgs.ConfigCategory != null)
                 {
-                    templates.ReadDefaults(templatesArgs);
+                    result = templates.ReadDefaults(templatesArgs);
                 }
 
                 //Group (Customhatch collection) - for future use
 
-                return true;
+                return result;
             }
             catch (Exception ex)
             {
@@ -143,7 +144,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
             try
             {
                 des.groupName = this.groupName;
-                des.templates = this.templates;
+                des.templates = (CustomHatchTemplates)this.templates.Clone();
 
                 // Checks this table's childTables, but copies into des.childTables, so a
                 // destination without a list of its own throws. The exception is logged and
