@@ -114,12 +114,12 @@ namespace Brivelin.CyCore.Settings
                 }
                 else
                 {
-                    // At 20 entries the least used of the first 15 is dropped; on a tie the later
+                    // At 20 entries the least used of all entries is dropped; on a tie the later
                     // entry is chosen because of the <= test.
                     if (this.usedMaterials.Count >= 20)
                     {
                         UsedMaterialItem leastItem = this.usedMaterials[0];
-                        for (int i = 1; i < 15; i++)
+                        for (int i = 1; i < this.usedMaterials.Count; i++)
                         {
                             if (this.usedMaterials[i].CntUsed <= leastItem.CntUsed)
                                 leastItem = this.usedMaterials[i];

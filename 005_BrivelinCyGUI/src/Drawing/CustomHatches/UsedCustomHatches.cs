@@ -77,7 +77,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
                 if (m_UsedCustomHatches.Count >= 20)
                 {
                     UsedCustomHatchItem minUsedItem = m_UsedCustomHatches[0];
-                    for (int i = 1; i < 15; i++)
+                    for (int i = 1; i < m_UsedCustomHatches.Count; i++)
                     {
                         if (m_UsedCustomHatches[i].CntUsed <= minUsedItem.CntUsed)
                         {
