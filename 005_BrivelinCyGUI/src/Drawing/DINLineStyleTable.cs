@@ -146,7 +146,7 @@ namespace Brivelin.CyGUI.Drawing
 					GDILineStyle lineStyle = style;				
 					float penSize = 0.25f;
 
-					Pen penLine = new Pen(new SolidBrush(System.Drawing.Color.Red), penSize);
+					Pen penLine = new Pen(System.Drawing.Color.Red, penSize);
 					// Assigning DashPattern below also switches the pen to a custom dash style,
 					// whatever the enum value.
 					if (lineStyle.LinePenStyle == PenStyle.ISO128_02)
@@ -186,7 +186,15 @@ namespace Brivelin.CyGUI.Drawing
 						// GDI+ scales dash entries by pen width, so a run of 3 draws 0.75 units at
 						// width 0.25.
 						penLine.DashPattern = template;
+						if (lineStyle.LinePen != null && lineStyle.LinePen != penLine)
+						{
+							lineStyle.LinePen.Dispose();
+						}
 						lineStyle.LinePen = penLine;
+					}
+					else
+					{
+						penLine.Dispose();
 					}
 				}
 
