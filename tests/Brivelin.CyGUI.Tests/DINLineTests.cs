@@ -22,5 +22,16 @@ namespace Brivelin.CyGUI.Tests
             // No width, no pattern.
             Assert.Empty(line.ComputeDINLinePattern(100f, 0f));
         }
+
+        [Fact]
+        public void LongDashShortDashRepeatsEvery36Widths()
+        {
+            var line = new DashDashDINLine();
+            // w 1, length 180: round((180 - 24) / 36) = 4 repeats, (180 - 48) / 5 = 26.4 a long dash.
+            float[] pattern = line.ComputeDINLinePattern(180f, 1f);
+            Assert.Equal(4, line.CountLineSegments);
+            Assert.Equal(26.4f, pattern[0], 4);
+        }
+
     }
 }

@@ -80,10 +80,10 @@ namespace Brivelin.CyGUI.Drawing
                         return false;
                     }
                     // One repeat is a dash plus 12w of gaps and short dash. 24w is held back for
-                    // the end dash. Example: w=1, length 180 gives round(156/32)=5 repeats.
-                    iCountLineSegments = (int)System.Math.Round((fLengthLine - 24 * fWidthLine) / (32 * fWidthLine), 0);
-                    // There are n+1 dashes around n repeats. Continuing the example: (180 - 60) /
-                    // 6 = 20.
+                    // the end dash. Example: w=1, length 180 gives round(156/36)=4 repeats.
+                    iCountLineSegments = (int)System.Math.Round((fLengthLine - 24 * fWidthLine) / (36 * fWidthLine), 0);
+                    // There are n+1 dashes around n repeats. Continuing the example: (180 - 48) /
+                    // 5 = 26.4.
                     fLengthOfLines = (fLengthLine - 12 * fWidthLine * iCountLineSegments) / (iCountLineSegments + 1);
                     fMinLength = 60 * fWidthLine;
                     // Below 60w, the whole length becomes one dash. The count above is left as
