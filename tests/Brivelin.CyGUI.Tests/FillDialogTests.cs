@@ -90,5 +90,14 @@ namespace Brivelin.CyGUI.Tests
                 Assert.All(Enumerable.Range(0, 32), cell => Assert.Contains(Enumerable.Range(0, 625).Select(i => bitmap.GetPixel(cell % 8 * 25 + i % 25, cell / 8 * 25 + i / 25)), c => c.GetBrightness() < 0.5f));
             }
         }
+
+        /// <summary>A custom hatch brush is made for an area away from the origin too.</summary>
+        [Fact]
+        public void ACustomHatchBrushIsMadeForAnAreaAwayFromTheOrigin()
+        {
+            FillProperties fill = new FillProperties { FillStyle = FillStyle.CustomHatch };
+            using (Brush brush = fill.CreateBrush(new Rectangle(50, 40, 100, 80)))
+                Assert.IsType<TextureBrush>(brush);
+        }
     }
 }

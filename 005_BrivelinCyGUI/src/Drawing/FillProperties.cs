@@ -340,7 +340,7 @@ namespace Brivelin.CyGUI.Drawing
 							this.CHatch.DrawCustomHatch(bitmap, null);
 						}
 						
-						textureBrush = (this.Image == null ? null : new TextureBrush(this.Image, rect));
+						textureBrush = (this.Image == null ? null : new TextureBrush(this.Image, new Rectangle(Point.Empty, rect.Size)));
 						
 						if (textureBrush != null)
 						{
@@ -492,6 +492,9 @@ namespace Brivelin.CyGUI.Drawing
 				// itself under Equals.
 				switch (fillProps.fillStyle)
 				{
+					case FillStyle.Empty:
+						return true;
+						
 					case FillStyle.Solid:
 						return (this.fillColor == fillProps.fillColor);
 									
@@ -499,8 +502,8 @@ namespace Brivelin.CyGUI.Drawing
 						bool imagesEqual;
 						if (this.storeImagePath)
 						{
-							// Paths are compared case-insensitively, but GetHashCode hashes them
-							// case-sensitively.
+							// Paths are compared case-insensitively, and GetHashCode hashes them
+							// case-insensitively as well.
 							imagesEqual = (string.Compare(this.imagePath, fillProps.imagePath, true) == 0);
 						}
 						else
@@ -542,11 +545,11 @@ namespace Brivelin.CyGUI.Drawing
 					return (FillStyle.GetHashCode() ^ this.FillColor.GetHashCode());
 					
 				case FillStyle.Texture:
-					// This hash includes both the image and the path, whichever storage mode is
-					// active.
+					// This hash includes the path in path mode and the image otherwise.
 					return (FillStyle.GetHashCode() ^ storeImagePath.GetHashCode() 
-					        ^ ((this.Image == null) ? 0 : this.Image.GetHashCode()) 
-					        ^ ((this.imagePath != null) ? this.imagePath.GetHashCode() : 0) 
+					        ^ (this.storeImagePath
+					            ? ((this.imagePath != null) ? StringComparer.CurrentCultureIgnoreCase.GetHashCode(this.imagePath) : 0)
+					            : ((this.Image == null) ? 0 : this.Image.GetHashCode()))
 					        ^ (this.Transform != null ? this.Transform.GetHashCode() : 0)
 					        ^ this.WrapMode.GetHashCode());
 					
