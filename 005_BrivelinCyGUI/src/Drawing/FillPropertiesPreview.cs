@@ -66,7 +66,7 @@ namespace Brivelin.CyGUI.Drawing
 			if(fillProperties==null)										// default paint style
 			{
 				using(LinearGradientBrush linGrBrush = new LinearGradientBrush(
-					e.ClipRectangle,Color.AliceBlue,Color.YellowGreen, LinearGradientMode.ForwardDiagonal))
+					this.ClientRectangle,Color.AliceBlue,Color.YellowGreen, LinearGradientMode.ForwardDiagonal))
 				{                                        
 					e.Graphics.FillRectangle(linGrBrush, e.ClipRectangle);
 				}
@@ -75,7 +75,7 @@ namespace Brivelin.CyGUI.Drawing
 			{
 				// CreateBrush may return null, for example when there is nothing to fill; the
 				// background is then left unpainted.
-				using( Brush brush = fillProperties.CreateBrush( e.ClipRectangle ) )
+				using( Brush brush = fillProperties.CreateBrush( this.ClientRectangle ) )
 				{
 					if( brush != null )
 					{                        						
@@ -99,6 +99,7 @@ namespace Brivelin.CyGUI.Drawing
 			{               									
 				OnPropertiesChanged( new PropertiesPreviewEventArgs(this.data) );
 			}						
+			dialog.Dispose();
 			// Repaints even after Cancel, since the dialog may already have changed the shared
 			// data.
 			this.Invalidate();

@@ -81,7 +81,7 @@ namespace Brivelin.CyGUI.Drawing
             try
             {                
 	            using(LinearGradientBrush linGrBrush = new LinearGradientBrush(
-	                e.ClipRectangle,SystemColors.ControlLightLight,SystemColors.Control, LinearGradientMode.ForwardDiagonal))
+	                this.ClientRectangle,SystemColors.ControlLightLight,SystemColors.Control, LinearGradientMode.ForwardDiagonal))
 	            {                                        
 		            e.Graphics.FillRectangle(linGrBrush, e.ClipRectangle);
 	            }
@@ -93,8 +93,8 @@ namespace Brivelin.CyGUI.Drawing
 	            e.Graphics.PageScale = 1.0f;
 
 	            // convert unit width into millimeters
-	            float width = (e.ClipRectangle.Width /e.Graphics.DpiX) * 25.3998f;
-	            float height = (e.ClipRectangle.Height /e.Graphics.DpiY) * 25.3998f;
+	            float width = (this.ClientRectangle.Width /e.Graphics.DpiX) * 25.3998f;
+	            float height = (this.ClientRectangle.Height /e.Graphics.DpiY) * 25.3998f;
 
 	            LineProperties lineProperties = this.data as LineProperties;
 
@@ -142,19 +142,19 @@ namespace Brivelin.CyGUI.Drawing
                             pen.Width = lineProperties.SetGraphicsUnitWidth( e.Graphics);
 
                             double len = this.Size.Width * 0.01;
-                            double deviation = e.ClipRectangle.Height * 0.5;
+                            double deviation = this.ClientRectangle.Height * 0.5;
                             if (lineProperties.PenStyle == PenStyle.Deviation_9)
                             {
                                 // This style uses a larger amplitude and starts near the top, so
                                 // its shape fits in the preview.
-                                deviation = e.ClipRectangle.Height * 0.7;
+                                deviation = this.ClientRectangle.Height * 0.7;
                             }
                             lineStyle.CalculateScale(deviation * 0.01);
                             Brivelin.PrilaZo.Collections.BaseList<System.Drawing.PointF> points = lineStyle.CreateLinePoints(len);
 
                             PointF[] scaledPoints = new PointF[points.Count];
 
-                            float startY = e.ClipRectangle.Height * 0.5f;
+                            float startY = this.ClientRectangle.Height * 0.5f;
                             if (lineProperties.PenStyle == PenStyle.Deviation_9)
                             {
                                 startY = 3;
@@ -206,6 +206,7 @@ namespace Brivelin.CyGUI.Drawing
 			{               									
 				OnPropertiesChanged( new PropertiesPreviewEventArgs(this.data) );
 			}			
+			dialog.Dispose();
 			// Repaints even after Cancel, since the dialog may already have changed the shared
 			// data.
 			this.Invalidate();
