@@ -33,5 +33,16 @@ namespace Brivelin.CyGUI.Tests
             Assert.Equal(26.4f, pattern[0], 4);
         }
 
+        [Fact]
+        public void ADeviationLineEndsOnItsLengthAlongItsLastStep()
+        {
+            var style = new GDIDeviationLineStyle();
+            style.Deviations.Add(new System.Drawing.PointF(50, 20));
+            style.Deviations.Add(new System.Drawing.PointF(50, -20));
+            // (0,0), (0.5,0.2), (1,0): cut at 0.75 halfway down the second step.
+            var points = style.CreateLinePoints(0.75);
+            Assert.Equal(0.75f, points[points.Count - 1].X, 4);
+            Assert.Equal(0.1f, points[points.Count - 1].Y, 4);
+        }
     }
 }

@@ -135,6 +135,7 @@ namespace Brivelin.CyGUI.Drawing
                 // break stops mid-copy, so the last point may overshoot dLineLen.
                 while (fx <= line[1].X)
                 {
+                    float fxPrev = fx;
                     if (!mirrow)
                     foreach(PointF p in deviations)
                     {
@@ -154,22 +155,24 @@ namespace Brivelin.CyGUI.Drawing
                         fx = newPoint.X;
                         if (fx > line[1].X) break;
                     }
+                    if (fx <= fxPrev) break;
                 }
 
-                // Moves the last point along the last segment's direction by dLineLen minus the
-                // previous X. This lands exactly on X = dLineLen only when that segment is
-                // horizontal. For example, previous point (0.8,0) and last point (1.2,0) with
-                // length 1 give (1,0).
+                // Clips the last segment at X = dLineLen, keeping its slope. For example,
+                // previous point (0.8,0) and last point (1.2,0) with length 1 give (1,0).
                 if (list.Count > 1)
                 {
                     PointF lastPoint = list[list.Count - 1];
                     PointF prevLastPoint = list[list.Count - 2];
                     Vector2 frv = new Vector2(prevLastPoint.X, prevLastPoint.Y);
 
-                    Vector2 vend = Vector2.Normalize(new Vector2(lastPoint.X, lastPoint.Y) - frv);
-                    double fxx = dLineLen - frv.x;
-                    Vector2 endpoint= frv+vend * fxx;
-                    list[list.Count - 1] = new PointF((float)endpoint.x, (float)endpoint.y);
+                    Vector2 vend = new Vector2(lastPoint.X, lastPoint.Y) - frv;
+                    if (vend.x > 0)
+                    {
+                        double fxx = (dLineLen - frv.x) / vend.x;
+                        Vector2 endpoint= frv+vend * fxx;
+                        list[list.Count - 1] = new PointF((float)endpoint.x, (float)endpoint.y);
+                    }
 
                 }
                 return list;
