@@ -382,14 +382,18 @@ namespace Brivelin.CyGUI.Drawing
             LineProperties lineProps = obj as LineProperties;
             if (lineProps != null)
 			{
-				// Only Solid and Filled can compare equal; any other style, including Empty, is
-				// never equal even to an identical object.
+				// Only Empty, Solid and Filled can compare equal; any other style is never equal
+				// even to an identical object.
 				if( lineStyle != lineProps.lineStyle )
 				{
 					return false;
 				}
 				switch( lineProps.lineStyle )
 				{
+					case Drawing.LineStyle.Empty:
+					{
+						return true;
+					}
 					case Drawing.LineStyle.Solid:
 					{
 						return CyMath.Util.NearEqual( this.width, lineProps.width )
@@ -428,9 +432,9 @@ namespace Brivelin.CyGUI.Drawing
 				}
 				case Drawing.LineStyle.Filled:
 				{					
-					// Hashes Width exactly although Equals compares it only approximately, and a
-					// null FillProperties throws here.
-					return LineStyle.GetHashCode() ^ Width.GetHashCode() ^ PenStyle.GetHashCode() ^ FillProperties.GetHashCode();
+					// Width is left out because Equals only near-compares it; a null FillProperties
+					// adds nothing to the hash.
+					return LineStyle.GetHashCode() ^ PenStyle.GetHashCode() ^ ( FillProperties != null ? FillProperties.GetHashCode() : 0 );
 				}				
 			}
 			return LineStyle.GetHashCode();
@@ -754,6 +758,8 @@ namespace Brivelin.CyGUI.Drawing
 					if( brush != null )
 					{
 						pen = new Pen( brush, unitWidth );						
+						// CreateBrush may return the shared Brushes.Transparent, which stays undisposed.
+						if( brush != Brushes.Transparent ) brush.Dispose();
 					}
 					else
 					{                        	
