@@ -127,19 +127,21 @@ namespace Brivelin.CyGUI.Drawing
                 else
                 {
                     this.optLineStyle.Value = (int)lineProps.LineStyle;
+                    this.pnlLinePreview.FillProperties = lineProps.FillProperties;
                     this.cboPenType.SelectedPenStyle = lineProps.PenStyle;
                     this.clrEditColor.Color = lineProps.LineColor;
                     this.cboPenWidth.PenWidth = lineProps.Width;
                     result = UpdateDialogDataResult.DialogUpdated;
                 }
                 this.UpdateGUIControls();
-                // Cleared only on the normal path. OnLinePropertyChanged reads this flag after the
+                // Also cleared in the catch block. OnLinePropertyChanged reads this flag after the
                 // call to decide whether to fire the event.
                 this.ignoreValueChanges = false;
                 return result;
             }
             catch (Exception ex)
             {
+                this.ignoreValueChanges = false;
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }
             return UpdateDialogDataResult.NoOperation;
