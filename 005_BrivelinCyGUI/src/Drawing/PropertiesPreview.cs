@@ -103,7 +103,7 @@ namespace Brivelin.CyGUI.Drawing
 		//----------------------------------
 		protected override void OnPaint( PaintEventArgs e ) {
 			// Draw border3d around the edges
-			ControlPaint.DrawBorder3D( e.Graphics, e.ClipRectangle, this.m_border3DStyle );
+			ControlPaint.DrawBorder3D( e.Graphics, this.ClientRectangle, this.m_border3DStyle );
 		}
 
 		#region Member Fields
