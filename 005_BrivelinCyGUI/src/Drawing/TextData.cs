@@ -57,8 +57,8 @@ namespace Brivelin.CyGUI.Drawing
 			this.color = fontColor;
 			this.style = theFont.Style;
 			this.scaled = scaled;
-			// Font.Size is in the font's own unit, while CreateFont treats Height as millimetres.
-			this.height = theFont.Size;
+			// Font.Size is in the font's own unit, so convert via points to the millimetres CreateFont expects.
+			this.height = theFont.SizeInPoints * 25.4f / 72f;
 			this.worldHeight = worldHeight;
 			this.hAlign = hAlign;
 			this.vAlign = vAlign;
@@ -388,7 +388,8 @@ namespace Brivelin.CyGUI.Drawing
 			if( theOtherSource != null ) {
 				// Match requirements of a non-scaled text
 				if( String.Compare( this.familyName, theOtherSource.familyName, true ) == 0 &&
-					this.color == theOtherSource.color && this.style == theOtherSource.style ) {
+					this.color == theOtherSource.color && this.style == theOtherSource.style &&
+					this.scaled == theOtherSource.scaled ) {
 					// Only the height that applies to the current mode is compared; the unused
 					// height, the charset and the pitch are ignored.
 					if( this.scaled ? (Util.NearEqual( this.worldHeight, theOtherSource.worldHeight ))
@@ -405,10 +406,10 @@ namespace Brivelin.CyGUI.Drawing
 		/// </summary>
 		/// <returns>A 32-bit signed integer that is the hash code for this instance of this object.</returns>
 		public override int GetHashCode() {
-			// Unlike Equals, familyName's hash is case-sensitive, so names that differ only in
-			// case compare equal but can hash differently; a null familyName throws here.
+			// Like Equals, familyName's hash ignores case, so names that differ only in case
+			// hash alike; a null familyName throws here.
 			int result =
-				this.familyName.GetHashCode() ^
+				StringComparer.CurrentCultureIgnoreCase.GetHashCode( this.familyName ) ^
 				this.color.GetHashCode() ^
 				this.style.GetHashCode() ^
 				(this.scaled ? this.worldHeight.GetHashCode() : this.height.GetHashCode()) ^
