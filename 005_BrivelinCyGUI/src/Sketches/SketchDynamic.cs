@@ -248,9 +248,9 @@ namespace Brivelin.CyGUI.Sketches
 				// removed; equal copies are not matched.
 				if ((object)this.sketchItemList[i].Element == (object)item)
 				{
-					// This path does not invalidate the view, so the removed shape stays on screen
-					// until the next repaint.
+					// The view is invalidated so the removed shape disappears from the screen.
 					this.sketchItemList.Remove(this.sketchItemList[i]);
+					this.Invalidate();
 					return true;
 				}
 			}
@@ -326,8 +326,8 @@ namespace Brivelin.CyGUI.Sketches
 
 			foreach (var it in this.ItemList)
 			{
-				// Every item is expected to have an element here; a text-only item would throw on
-				// this line.
+				// Items without an element (text items) have no box and are skipped.
+				if (it.Element == null) continue;
 				var box = it.Element.GetBox();
 				if (box != null)
 				{
@@ -367,6 +367,7 @@ namespace Brivelin.CyGUI.Sketches
 
 			foreach (var si in this.ItemList)
 			{
+				if (si.Element == null) continue;
 				var box = si.Element.GetBox();
 				if (box != null)
 				{
@@ -434,7 +435,7 @@ namespace Brivelin.CyGUI.Sketches
 				// Check whether item is within the item's select polygon,
 				// if so add it to the list (i.e. there may be more than one item at a specific
 				// mouse position).
-				if (item.Element.SelectPoly != null)
+				if (item.Element != null && item.Element.SelectPoly != null)
 				{
 					// Items with an empty select polygon can never be hit.
 					if (item.Element.SelectPoly.PointCount > 0)
@@ -531,9 +532,8 @@ namespace Brivelin.CyGUI.Sketches
 			this.sketchItemList.Add(si);
 			this.Invalidate();
 
-			// This returns the list capacity, not the index of the new item, so callers should not
-			// use it as an index.
-			return this.sketchItemList.Capacity;
+			// This returns the index of the new item.
+			return this.sketchItemList.Count - 1;
 		}
 
 		/// <summary>
@@ -620,6 +620,8 @@ namespace Brivelin.CyGUI.Sketches
 					si.Size = new Vector2(fSize.Width, fSize.Height);
 				}
 			}
+
+			graphics.Dispose();
 		}
 
 		/// <summary>
@@ -668,7 +670,7 @@ namespace Brivelin.CyGUI.Sketches
 			// Add a default frame.
 			var verts = new Vector2List(4);
 			int i0 = verts.Add(new Vector2(0.0, 0.0));
-			int i1 = verts.Add(new Vector2(0.0, 1.0));
+			int i1 = verts.Add(new Vector2(1.0, 0.0));
 			int i2 = verts.Add(new Vector2(1.0, 1.0));
 			int i3 = verts.Add(new Vector2(0.0, 1.0));
 
