@@ -76,6 +76,7 @@ namespace Brivelin.CyGUI.Sketches
 			this.text = text;
 
 			// Assign default font of the control.
+			this.font.Dispose();
 			this.font = control.Font;
 		}
 
@@ -253,7 +254,7 @@ namespace Brivelin.CyGUI.Sketches
 			{ 
 				// The font being replaced is disposed, so a font passed to a constructor or setter
 				// must not be used elsewhere afterwards.
-				if (this.font != null) this.font.Dispose();
+				if (this.font != null && (this.control == null || this.font != this.control.Font)) this.font.Dispose();
 				this.font = value; 
 			}
 		}
@@ -275,9 +276,8 @@ namespace Brivelin.CyGUI.Sketches
 			get { return this.text; }
 			set 
 			{ 
-				// The text is changed only when the new value equals the control's current Text;
-				// any other value is ignored. This throws when there is no control.
-				if (value == this.control.Text) this.text = value; 
+				// The text of the item is replaced by the new value.
+				this.text = value; 
 			}
 		}
 
