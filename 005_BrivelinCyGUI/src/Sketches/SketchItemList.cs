@@ -326,7 +326,7 @@ namespace Brivelin.CyGUI.Sketches
 
 		public SketchItemList Copy()
 		{
-			return new SketchItemList(_data.Count);
+			return new SketchItemList(this);
 		}
 
 		public void CopyTo(SketchItem[] array)
@@ -873,7 +873,15 @@ namespace Brivelin.CyGUI.Sketches
 
 			if (_data.IsUnique)
 			{
-				foreach (SketchItem value in array) CheckUniqueness(value);
+				for (int i = 0; i < length; i++)
+				{
+					CheckUniqueness(array[i]);
+
+					for (int j = 0; j < i; j++)
+					{
+						if ((object)array[j] == array[i]) throw new Brivelin.PrilaZo.BaseNotSupportedException(Strings.ListMustHoldOnlyUniqueObjects);
+					}
+				}
 			}
 
 			// Grows once for the whole range instead of once per item.
