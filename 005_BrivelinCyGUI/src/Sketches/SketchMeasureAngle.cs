@@ -118,6 +118,8 @@ namespace Brivelin.CyGUI.Sketches
 			}
 
 			g.Transform = m;
+			m.Dispose();
+			my.Dispose();
 
 
 
