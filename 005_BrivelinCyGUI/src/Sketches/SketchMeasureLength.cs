@@ -129,7 +129,7 @@ namespace Brivelin.CyGUI.Sketches
 		public override object Clone()
 		{
 			// The distance is already in pixels and non-negative, so the int constructor is used
-			// and the side would be lost; it is not copied back in CopyValues.
+			// and the side is copied back in CopyValues.
 			SketchMeasureLength clone = new SketchMeasureLength(this.parent, this.line, this.distance);
 			CopyValues(clone);
 			return clone;
@@ -278,7 +278,7 @@ namespace Brivelin.CyGUI.Sketches
 			else
 				ty = (int)(pt1[1].Y - 2 - textSize.Height);
 			
-			Matrix oldTransform = g.Transform.Clone();
+			Matrix oldTransform = g.Transform;
             Matrix transform = new Matrix();
 			// The rotation is about the line's start point without the offset, so the offset line
 			// turns together with the measured line.
@@ -340,6 +340,7 @@ namespace Brivelin.CyGUI.Sketches
                 tx = (int)tdr.x;
                 ty = (int)tdr.y;
 
+                transform.Dispose();
                 transform = new Matrix();
                 transform.Translate(-tx, -ty, MatrixOrder.Append);
                 transform.Rotate((float)textAngle, MatrixOrder.Append);
@@ -355,11 +356,15 @@ namespace Brivelin.CyGUI.Sketches
                 // canvas is not rotated.
                 g.Transform = oldTransform;
                 newFont.Dispose();
+                transform.Dispose();
+                oldTransform.Dispose();
             }
             else
             {
                 g.Transform = oldTransform;
                 newFont.Dispose();
+                transform.Dispose();
+                oldTransform.Dispose();
             }
 
             // Выделяющий полигон для выделения
@@ -391,6 +396,9 @@ namespace Brivelin.CyGUI.Sketches
 			    sketch.borderLength = this.borderLength;
 				sketch.resizeText = this.resizeText;
 				sketch.adjustDistance = this.adjustDistance;
+				sketch.direction = this.direction;
+				sketch.drawText = this.drawText;
+				sketch.drawLabel = this.drawLabel;
 			}
 		}
 
