@@ -145,12 +145,12 @@ namespace Brivelin.CyGUI.Sketches
 
 		    if (filling.Image != null)
 			{
-			    // All points are marked as line points, so the clip path is one closed outline
-			    // through the device points.
+			    // The first point starts the path and the others are line points, so the clip path
+			    // is one closed outline through the device points.
 			    byte[] flags = new byte[polygon.PointCount];
 			    flags[0] = 0;
 
-			    for (int a = 0; a < flags.Length; a++)
+			    for (int a = 1; a < flags.Length; a++)
 			        flags[a] = 1;
 
 			    GraphicsState state = g.Save();
@@ -187,6 +187,7 @@ namespace Brivelin.CyGUI.Sketches
 			    // Restoring the saved state removes the clip so the outline and later elements are
 			    // not cut off.
 			    g.Restore(state);
+			    path.Dispose();
 			}
             else 
 			    g.FillPolygon(brush, pts);
