@@ -59,7 +59,14 @@ namespace Brivelin.CyGUI.Sketches
                 
 					// Item size for text items is only set when painted, so hit testing uses the
 					// size from the last paint.
-					if(x >= it.Position.x && x <= it.Position.x + it.Size.x && y >= it.Position.y && y <= it.Position.y + it.Size.y)
+					double left = it.Position.x;
+					double top = it.Position.y;
+					if(it.Text.IndexOf(Resx.GetMessage("#stx7352")) >= 0)
+					{
+						left -= it.Size.x/2;
+						top -= it.Size.y/2;
+					}
+					if(x >= left && x <= left + it.Size.x && y >= top && y <= top + it.Size.y)
 						return it;
 				}
             }
@@ -184,7 +191,7 @@ namespace Brivelin.CyGUI.Sketches
 		private void Control_Enter(object sender, System.EventArgs e)
 		{
 			// The entered control is stored and the area is repainted to show its label red; Leave
-			// only clears it, without a repaint.
+			// clears it and repaints as well.
 			this.lastControl = (Control)sender;
 			this.Invalidate();
 		}
@@ -197,6 +204,7 @@ namespace Brivelin.CyGUI.Sketches
 		private void Control_Leave(object sender, System.EventArgs e)
 		{
 			this.lastControl = null;
+			this.Invalidate();
 		}
 		
 		/// <summary>
@@ -227,9 +235,11 @@ namespace Brivelin.CyGUI.Sketches
 	                    rect.Width = (int)it.Size.x;
 	                    rect.Height = (int)it.Size.y;
 
-	                    Pen pen = new Pen(it.Color);
-                        e.Graphics.FillEllipse(new SolidBrush(Color.White), rect);
+	                    using (Pen pen = new Pen(it.Color))
+	                    {
+                        e.Graphics.FillEllipse(Brushes.White, rect);
                         e.Graphics.DrawEllipse(pen, rect);
+	                    }
                     }
                     else
                     {
@@ -245,8 +255,8 @@ namespace Brivelin.CyGUI.Sketches
                         // colour follows the control state.
                         if (it.Color != Color.Transparent)
                         {
-                            SolidBrush sb = new SolidBrush(it.Color);
-                            e.Graphics.DrawString(it.Text, it.Font, sb, x, y);
+                            using (SolidBrush sb = new SolidBrush(it.Color))
+                                e.Graphics.DrawString(it.Text, it.Font, sb, x, y);
                         }
                         else if (it.Control.Enabled)
                         {
