@@ -38,5 +38,14 @@ namespace Brivelin.CyGUI.Tests
             t.PanStepY(5);
             Assert.Equal(new Point(190, 95), t.ViewManCtoDC(new Vector2(50, 50)));
         }
+
+        [Fact]
+        public void ADistortedFitStretchesEachAxisToTheView()
+        {
+            var t = new SketchTransformation(new Rectangle(0, 0, 400, 200), new Vector2(0, 0), new Vector2(100, 100), true);
+            Assert.Equal(4.0, t.ScaleX, 9);
+            Assert.Equal(new Point(400, 0), t.ViewManCtoDC(new Vector2(100, 100)));
+            Assert.Equal(new Point(0, 200), t.ViewManCtoDC(new Vector2(0, 0)));
+        }
     }
 }

@@ -68,10 +68,10 @@ namespace Brivelin.CyGUI.Sketches {
       double xc = viewRect.Width / 2.0;
       double yc = viewRect.Height / 2.0;
 
-      L = scale;
-      M = -scale;
-      P = -xmid * scale + xc;
-      T = ymid * scale + yc;
+      L = distorted ? w / dx : scale;
+      M = distorted ? -h / dy : -scale;
+      P = -xmid * L + xc;
+      T = -ymid * M + yc;
    }
 
 
