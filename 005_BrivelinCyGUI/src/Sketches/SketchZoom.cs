@@ -26,7 +26,7 @@ namespace Brivelin.CyGUI.Sketches {
     }
 
     public override object Clone() {
-      SketchZoom result = new SketchZoom(parent, this.xField, this.yField, this.radiusField);
+      SketchZoom result = new SketchZoom(parent, this.xField + this.radiusField, this.yField + this.radiusField, this.radiusField);
       CopyValues(result);
       return result;
     }
@@ -119,9 +119,9 @@ namespace Brivelin.CyGUI.Sketches {
       for (int x = 0; x < radiusField; x++) {
         for (int y = 0; y < radiusField; y++) {
           // Copies the radius-sized square at Position. Source pixels past the width or height, or
-          // at index 0 or below, become Color.Empty, which is transparent.
+          // below index 0, become Color.Empty, which is transparent.
           if (sourceBitmap.Size.Width > x + xField) {
-            if (sourceBitmap.Size.Height > y + yField && y + yField > 0 && x + xField > 0){
+            if (sourceBitmap.Size.Height > y + yField && y + yField >= 0 && x + xField >= 0){
               zoomBitmap.SetPixel(x, y, sourceBitmap.GetPixel(x + xField, y + yField));
             } else {
               zoomBitmap.SetPixel(x, y, Color.Empty);
