@@ -149,7 +149,7 @@ namespace A
         {
             try
             {
-                return ((pNcNode.Tag as RayXYZ).Tag as AL);
+                return ((pNcNode.Tag as RayXYZ).Tag as RafterPlacement).Union;
             }
             catch (Exception ex)
             {
