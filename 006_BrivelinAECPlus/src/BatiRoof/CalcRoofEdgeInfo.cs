@@ -115,7 +115,7 @@ namespace Brivelin.AECPlus.BatiRoof
                         // itemB が属している BL は除く
                         foreach (var other in blockList)
                         {
-                            if (!bl.Equals(other) && !other.ff)
+                            if (!done && !bl.Equals(other) && !other.ff)
                             {
                                 foreach (var itemA in other.L)
                                 {
@@ -148,6 +148,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                                         // 再計算用に
                                         refItem.Add(itemB);
+                                        break;
                                     }
                                 }
                             }
