@@ -51,9 +51,10 @@ namespace Brivelin.AECPlus.BatiRoof {
 
         public EavesCap(EavesCap source)
             : base(source) {
-            // Only CreateEavesCap and Tag are copied here. The relative offsets are left to the
-            // base copy constructor.
+            // CreateEavesCap and Tag are copied here, together with the relative offsets.
             CopyValues(this, source);
+            mEavesHeight = source.mEavesHeight;
+            mOverhang = source.mOverhang;
         }
 
         /// <summary>
