@@ -91,6 +91,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     // The dialog result is ignored; the method returns true whenever no exception
                     // was thrown.
                     DialogResult rs = retval.ShowDialog();
+                    retval.Dispose();
                 }
                 return true;
             }
