@@ -86,9 +86,9 @@ namespace Brivelin.AECPlus.BatiRoof
 				return UpdateDialogDataResult.UpdateCanceled;
 			}
 
-            // Only WoodenPartListData is handled here; a RoofEdgeListData page returns
+            // Only RoofEdgeListData is handled here; any other data returns
             // NothingToDo.
-            if (!(  this.Data is WoodenPartListData))
+            if (!(  this.Data is RoofEdgeListData))
             {
                 return UpdateDialogDataResult.NoOperation;
             }
@@ -168,8 +168,11 @@ namespace Brivelin.AECPlus.BatiRoof
         {
             base.PostInitialize();
             // Builds the controls here when the constructor deferred it; a page created with the
-            // default constructor calls InitializeComponent a second time.
-            this.InitializeComponent2();
+            // default constructor already has them.
+            if (this.button1 == null)
+            {
+                this.InitializeComponent2();
+            }
         }
         #endregion // public overrides
 
