@@ -185,7 +185,7 @@ namespace Brivelin.AECPlus.BatiRoof
          (newZ2 > z1a - eps && newZ2 < newZ1 + eps))
         {
          // When j is higher, the joint moves to purlin j, pfetteI becomes purlin j with no second
-         // support, and i is tagged out so it is not processed again.
+         // support, and i and j are tagged out so neither is processed again.
          if (newZ1 > newZ2)
          {
           listAsynmptote[j].Tag = null;
@@ -193,6 +193,7 @@ namespace Brivelin.AECPlus.BatiRoof
          else
          {
           listAsynmptote[i].Tag = null;
+          listAsynmptote[j].Tag = null;
           pfetteI = listSortPurlins[j];
           pfetteJ = null;
          }
@@ -364,6 +365,7 @@ namespace Brivelin.AECPlus.BatiRoof
    paraCnc.isAutoCnc = true;
    AECEventArgs eventAndPara = new AECEventArgs(paraCnc, eAECEventArgsDescription.eRoofStyleCncJointsAutomatic);
    AECEvents.FireOnPlaceCnc(this, eventAndPara);
+   createdCuts = true;
    } catch (Exception ex) 
    {
     Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
