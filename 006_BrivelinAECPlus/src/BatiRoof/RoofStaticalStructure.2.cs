@@ -136,11 +136,11 @@ namespace Brivelin.AECPlus.BatiRoof
                                     }
                                     double num2 = point.x - vector.x;
                                     double num3 = point.y - vector.y;
-                                    // tolerance is compared with the squared XY distance, so 0.001
-                                    // accepts ends up to about 0.0316 apart. Example: dx = 0.02,
-                                    // dy = 0.02 gives 0.0008, which is a match. Height is ignored
+                                    // tolerance is compared with the XY distance, both squared, so
+                                    // 0.001 accepts ends up to 0.001 apart. Example: dx = 0.02,
+                                    // dy = 0.02 gives 0.0008, which is no match. Height is ignored
                                     // here; the z-band test above handles it.
-                                    if (Math.Abs(num2 * num2 + num3 * num3) < tolerance)
+                                    if (Math.Abs(num2 * num2 + num3 * num3) < tolerance * tolerance)
                                     {
                                         return current;
                                     }
