@@ -272,11 +272,9 @@ namespace Brivelin.AECPlus.BatiRoof
                                 }
                                 if (crease.CreaseReference is C1DormerCreaseShed)
                                 {
-                                    // Here the height comes from the neighbour crease even though
-                                    // the check is on this crease's reference. A neighbour whose
-                                    // data is not a RoofCrease throws, and the outer catch then
-                                    // returns false.
-                                    T_translate = (neighbourCrease.CreaseDataReference as RoofCrease).Rafter.Height;
+                                    // Here the height comes from this crease's own rafter, since
+                                    // the check is on this crease's reference.
+                                    T_translate = crease.Rafter.Height;
                                 }
                             }
                             PlanePN T_pn = new PlanePN(T_NeighbourSurface.Points[0].Clone() as Vector3, T_NeighbourSurface.GetPolygonPlane().Normal, null);
