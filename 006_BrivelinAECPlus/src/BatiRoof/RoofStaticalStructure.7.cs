@@ -245,7 +245,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                         // pno is the lower end of the type 4 edge; the type 6 and
                                         // type 1 edges are looked up at that point with tolerance
                                         // 0.0001.
-                                        if (pno.z < neededgeop.z)
+                                        if (pno.z > neededgeop.z)
                                         {
                                             pno = neededgeop;
                                         }
