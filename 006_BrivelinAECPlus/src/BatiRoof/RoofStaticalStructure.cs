@@ -616,13 +616,13 @@ namespace Brivelin.AECPlus.BatiRoof
 								{
 									continue;
 								}
-								if ((double)lambdaPlumb < (double)(-single) && (double)lambdaPlumb > (double)length + (double)single)
+								if ((double)lambdaPlumb < (double)(-single) || (double)lambdaPlumb > (double)length + (double)single)
 								{
 									continue;
 								}
 								double length1 = rayXYZ.Dir.Length;
 								double lambdaPlumb1 = RayXYZ.GetLambdaPlumb(rayXYZ, vector3);
-								if ((double)lambdaPlumb1 < (double)(-single) && (double)lambdaPlumb1 > length1 + (double)single)
+								if ((double)lambdaPlumb1 < (double)(-single) || (double)lambdaPlumb1 > length1 + (double)single)
 								{
 									continue;
 								}
