@@ -88,17 +88,18 @@ namespace Brivelin.AECPlus.BatiRoof
 
                     BaseObjectCollList dormerCollection = aRoof.FindChildren(typeof(BaseDormerShape), true);
                     int nCount2 = 1;
+                    Poly2List roofOutlines = outlines;
                     foreach (BaseDormerShape dorm in dormerCollection)
                     {
+                        outlines = roofOutlines;
 
                         DrawData dormerDrawData = new DrawData(ResourceHelper.GetString(200520) + "  " + nCount2.ToString(),
                                                                dorm.ParentStory.DialogTitle, true);
 
                         
                         // The dormer's base polygon replaces the storey outlines as the clip
-                        // region, which drops any holes. If there is no base polygon, outlines
-                        // keeps its previous value: the storey outlines of the roof, or the base
-                        // of the previous dormer.
+                        // region, which drops any holes. If there is no base polygon, the
+                        // storey outlines of the roof are used.
                         Poly3List basepoly = dorm.GetBasePolygon(dorm.Roof,0);
                         if (basepoly != null)
                         {
@@ -130,6 +131,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     RoofSurfaceListPreviewDlg roofSurfacePrev = new RoofSurfaceListPreviewDlg(drawDatas);
                     roofSurfacePrev.ShowDialog();
+                    roofSurfacePrev.Dispose();
                 }
                 return true;
             }
@@ -316,9 +318,8 @@ namespace Brivelin.AECPlus.BatiRoof
                             // The tag on the first vertex holds the index of the hole in the
                             // filtered hole list; skipped holes still advance nCounter so indices
                             // stay aligned. If the clip returns an empty list, newHole has no
-                            // points and this indexer call throws, which the outer catch turns
-                            // into a null result for the whole surface.
-                            newHole[0].Tag = nCounter; // hole index
+                            // points and no tag is set.
+                            if (newHole.PointCount > 0) newHole[0].Tag = nCounter; // hole index
                             if ((newHole != null) && (newHole.PointCount > 2))
                             {
                                 // Holes with an area of 0.0001 or less are discarded in the same
@@ -416,7 +417,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             }
                             // The index is stored on the first vertex, with the same rule and the
                             // same empty-clip behaviour as in the net calculation.
-                            newHole[0].Tag = nCounter; // hole index
+                            if (newHole.PointCount > 0) newHole[0].Tag = nCounter; // hole index
                             if ((newHole != null) && (newHole.PointCount > 2))
                             {
                                 if (newHole.Area > 0.0001)
@@ -549,6 +550,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                 // Paint it
                 DrawElements(g, polyList, clr);
+                g.Dispose();
 
                 // Rotating 180 degrees and flipping on X amounts to a vertical flip, which turns
                 // Y-up model coordinates into the Y-down image.
@@ -597,35 +599,35 @@ namespace Brivelin.AECPlus.BatiRoof
                         Bitmap bitmap = poly2[0].Tag as Bitmap;
                         if (bitmap != null)
                         {
-                            g.FillPolygon((Brush)new TextureBrush(bitmap), points);
+                            using (Brush brush = new TextureBrush(bitmap)) g.FillPolygon(brush, points);
                         } 
                         else if (alwaysThisColor == Color.Transparent)
                         {
-                            g.FillPolygon((Brush)new SolidBrush((Color)poly2[0].Tag), points);
+                            using (Brush brush = new SolidBrush((Color)poly2[0].Tag)) g.FillPolygon(brush, points);
                         }
                         else
                         {
-                            g.FillPolygon((Brush)new SolidBrush(alwaysThisColor), points);
+                            using (Brush brush = new SolidBrush(alwaysThisColor)) g.FillPolygon(brush, points);
                         }
                     }
                     else if (!alwaysThisColor.IsEmpty)
                     {
-                        g.FillPolygon((Brush)new SolidBrush(alwaysThisColor), points);
+                        using (Brush brush = new SolidBrush(alwaysThisColor)) g.FillPolygon(brush, points);
                     }
                     else
                     {
-                        g.FillPolygon((Brush)new SolidBrush(Color.White), points);
+                        using (Brush brush = new SolidBrush(Color.White)) g.FillPolygon(brush, points);
                     }
 
                     // The second vertex's tag, when it is a Color, sets the outline pen, so each
                     // polygon needs at least two points.
                     if (poly2[1].Tag is Color)
                     {
-                        g.DrawPolygon(new Pen((Color)poly2[1].Tag), points);
+                        using (Pen pen = new Pen((Color)poly2[1].Tag)) g.DrawPolygon(pen, points);
                     }
                     else
                     {
-                        g.DrawPolygon(new Pen(Color.Black), points);
+                        using (Pen pen = new Pen(Color.Black)) g.DrawPolygon(pen, points);
                     }
 
                 }
