@@ -128,10 +128,12 @@ namespace Brivelin.AECPlus.BatiRoof
                 ArrayList geoPolys = ComputeSurfaces(roofElement, outlineContours, RoofSurfaceType.BASE);
 
                 int surNumber = 0;
+                int polyIndex = -1;
                 // Verge creases are skipped and are not counted by surNumber, so surface names are
                 // numbered 1, 2, 3 over non-verge faces only.
                 foreach (GarmeZo.GarmeZoSurface surface in (Poly3List)geoPolys[0])
                 {
+                    polyIndex++;
                     if (!surface.Crease.IsVerge)
                     {
                         // The inside and outside splits for all faces are recalculated on each
@@ -145,8 +147,8 @@ namespace Brivelin.AECPlus.BatiRoof
                         valSurface.valCompArea = surface.Area;
                         // The inside area is the sum of the sloped sub-polygons inside the
                         // outline. Holes are not subtracted here.
-                        valSurface.valInnrArea = ComputeSurfaceArea((Poly3List)listReduceHoles[surNumber]);
-                        valSurface.valOutrArea = ComputeSurfaceArea((Poly3List)listIncreaseHoles[surNumber]);
+                        valSurface.valInnrArea = ComputeSurfaceArea((Poly3List)listReduceHoles[polyIndex]);
+                        valSurface.valOutrArea = ComputeSurfaceArea((Poly3List)listIncreaseHoles[polyIndex]);
                         valSurface.parent = strRoof;
 
                         Poly2List combinePolysMainView = ConvertToPoly2List(ConvertToPoly2List((Poly3List)geoPolys[0]), Color.LightGray, Color.Gray);
@@ -165,8 +167,8 @@ namespace Brivelin.AECPlus.BatiRoof
 
                         Bitmap bptTopView = RoofSurfaceListData.DrawIt(combinePolysTopView, Color.Red, 64, 64);
                         Bitmap bpCompAreaFigure = valSurface.BitmapCompArea(bptTopView);
-                        Poly2List innrPolys = ConvertToPoly2List((Poly3List)listReduceHoles[surNumber]);
-                        Poly2List outrPolys = ConvertToPoly2List((Poly3List)listIncreaseHoles[surNumber]);
+                        Poly2List innrPolys = ConvertToPoly2List((Poly3List)listReduceHoles[polyIndex]);
+                        Poly2List outrPolys = ConvertToPoly2List((Poly3List)listIncreaseHoles[polyIndex]);
 
                         // The outside preview draws the inside part as a white background and the
                         // outside part on top in sky blue. The inside preview below uses the
@@ -192,8 +194,8 @@ namespace Brivelin.AECPlus.BatiRoof
                                 ValueSurHole valHole = new ValueSurHole(strHole);
 
                                 valHole.valCompArea = surHole.Area;
-                                valHole.valInnrArea = ComputeHoleArea((Poly3List)listReduceHoles[surNumber], iHole);
-                                valHole.valOutrArea = ComputeHoleArea((Poly3List)listIncreaseHoles[surNumber], iHole);
+                                valHole.valInnrArea = ComputeHoleArea((Poly3List)listReduceHoles[polyIndex], iHole);
+                                valHole.valOutrArea = ComputeHoleArea((Poly3List)listIncreaseHoles[polyIndex], iHole);
                                 valHole.parent = strSur;
 
                                 Poly2List geoPoly2List = new Poly2List();
