@@ -459,11 +459,16 @@ namespace Brivelin.AECPlus.BatiRoof.SectionPair
       }
 
       // ShowControls checks a radio button, and its CheckedChanged handler may already call
-      // UpdateAdjustDialog before the guarded call below.
+      // UpdateAdjustDialog before the guarded call below. A preset target height is kept.
+      double presetHeight = eavesHeight_.Value;
       ShowControls();
       if (setControls_)
       {
         UpdateAdjustDialog();
+      }
+      else
+      {
+        eavesHeight_.Value = presetHeight;
       }
     }
 
