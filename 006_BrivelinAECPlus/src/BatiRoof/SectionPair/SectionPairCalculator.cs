@@ -116,7 +116,7 @@ namespace Brivelin.AECPlus.BatiRoof.SectionPair
             }
 
             mCeilingHeight = source.mCeilingHeight;
-            mDormerOffset = source.mDormerOffset.Clone() as Vector2;
+            mDormerOffset = source.mDormerOffset != null ? source.mDormerOffset.Clone() as Vector2 : null;
             mSetStandards = source.mSetStandards;
             mSectionExchanged = source.mSectionExchanged;
         }
@@ -1188,7 +1188,7 @@ namespace Brivelin.AECPlus.BatiRoof.SectionPair
 
             try
             {
-                BaseRoofSection baseSec = mTheRoofBuffer.FindRoofSection(mSecLeft.BaseObjectReference);
+                BaseRoofSection baseSec = mTheRoofBuffer.FindRoofSection((mSecLeft != null ? mSecLeft : mSecRight).BaseObjectReference);
                 if (baseSec == null)
                 {
                     return width;
