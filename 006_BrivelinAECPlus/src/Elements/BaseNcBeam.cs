@@ -136,9 +136,12 @@ namespace Brivelin.AECPlus.Elements
       csPoints.Add(globalMatrix.MultPointX(0));
       int dummy = csPoints.Add(globalMatrix.MultPointX(axisLen));
 
-      // The name is always replaced here, unlike the other constructors, which replace it only
-      // when it is empty. The node still receives properties.Name.
-      BeamProperties.Name = ResourceHelper.GetString("strBeam");
+      // The name is replaced here only when it is empty, as in the other constructors.
+      // The node still receives properties.Name.
+      if (properties.Name.Length < 1)
+      {
+        BeamProperties.Name = ResourceHelper.GetString("strBeam");
+      }
 
       NcTree tree = new NcTree();
       // Only the first cross-section polygon is used, so crossSection must hold at least one.
