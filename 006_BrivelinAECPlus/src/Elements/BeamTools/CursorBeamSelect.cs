@@ -148,8 +148,8 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 
 		/// <summary>
 		/// The 2D overlay is drawn only while the tool is a ToolNestable. Lines are cleared first
-		/// so that nothing from the previous frame remains. Both DrawBoxes2D and DrawLines2D are
-		/// gated on the boxed flag, not on the line flag that Draw3D uses.
+		/// so that nothing from the previous frame remains. DrawBoxes2D is gated on the boxed flag
+		/// and DrawLines2D on the line flag, as in Draw3D.
 		/// </summary>
 		public override void Draw(Graphics graphics, IViewMapGeo viewMap, Vector3 point)
 		{
@@ -163,7 +163,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 				{
 					this.DrawBoxes2D();
 				}
-				bool flag3 = FlagSet.AnyFlagsSet(this.flags, CursorBeamSelectFlags.boxed);
+				bool flag3 = FlagSet.AnyFlagsSet(this.flags, CursorBeamSelectFlags.line);
 				if (flag3)
 				{
 					this.DrawLines2D();
@@ -1293,6 +1293,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 						AECNcNodeElement beam = null;
 						TargetBeam targetBeam = null;
 						TransparentBeam transparentBeam = null;
+						num = 0.02;
 						bool flag4 = obj is AECNcNodeElement;
 						if (flag4)
 						{
@@ -1322,9 +1323,8 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 								if (flag8)
 								{
 									beam = transparentBeam.bough;
-									// Once a transparent beam is met, the margin is set to 0 and
-									// is never reset. Every object after it in the list is then
-									// drawn without the margin.
+									// A transparent beam is drawn with the margin set to 0. The
+									// margin is restored for the next object in the list.
 									num = 0.0;
 								}
 							}
