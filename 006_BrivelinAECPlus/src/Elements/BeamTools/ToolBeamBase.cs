@@ -99,7 +99,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                 Trace.WriteLine("Lot-Richtung : " + direction.ToString());
 
                 // Senkrechte auf dem lokalen Koordnaten System bestimmen.
-                Vector3 perpendicularDir = Vector3.Normalize(new Vector3(-direction.y, -direction.x, 0));
+                Vector3 perpendicularDir = Vector3.Normalize(new Vector3(-direction.y, direction.x, 0));
                 // Lokalen die Senkrechte in das Weltkoordinatensystem tansformieren.
                 mPlumbDirection = referencePlaneMatrix.MultNormalNotNormalize(perpendicularDir);
             }
@@ -579,7 +579,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                     }
                     else
                     {
-                        rot = Math.PI / 2;
+                        rot = (divDW_hypo < 0) ? -Math.PI / 2 : Math.PI / 2;
                     }
                 }
                 else
