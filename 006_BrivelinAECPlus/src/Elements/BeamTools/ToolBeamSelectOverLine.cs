@@ -88,7 +88,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                                 RayXYZ right = RayXYZ.GetXAxis(matrix, boxSize.x);
                                 double lambdaInterSection = right.GetLambdaInterSection(planePN);
                                 Vector3 point = right.Org + right.Dir * lambdaInterSection;
-                                if (lambdaInterSection > 1e-05 && lambdaInterSection < right.Dir.Length && line.OnLineSegment(point))
+                                if (lambdaInterSection > 1e-05 && lambdaInterSection * right.Dir.Length < boxSize.x && line.OnLineSegment(point))
                                 {
                                     ((aECNcNodeElement).Bough).Tag = point;
                                     baseObjectCollList.Add(aECNcNodeElement);
