@@ -36,9 +36,8 @@ namespace Brivelin.AECPlus.Elements.BeamTools
             if (base.ResultingObject == null)
             {
                 CursorBeamSelect curs = this.Cursor as CursorBeamSelect;
-                if (curs == null) return;
-
-                curs.ClearTransparentBeams(this.Document);
+                if (curs != null)
+                    curs.ClearTransparentBeams(this.Document);
             }
             base.OnDeactivate();
         }
