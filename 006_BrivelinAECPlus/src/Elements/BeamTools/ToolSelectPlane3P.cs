@@ -177,11 +177,13 @@ namespace Brivelin.AECPlus.Elements.BeamTools
 		}
 
 		/// <summary>
-		/// Builds the plane from the current triangle with no step check, so ending early uses
-		/// unset or moving corners.
+		/// Builds the plane from the current triangle once at least two points are picked; the
+		/// third corner may still be the moving one.
 		/// </summary>
 		public void Menu_BeamSelectionEnd(object sender, EventArgs e)
 		{
+			if(this.Step<2)
+				return;
             this.inputPlane = new PlanePN(this.nLine.p1, this.nLine.Normal);
 			Triangle3List tl=new Triangle3List();
 			tl.Add(this.nLine);
