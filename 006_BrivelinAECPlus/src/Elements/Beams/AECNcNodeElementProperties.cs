@@ -230,8 +230,8 @@ namespace Brivelin.AECPlus.Elements.Beams
     }
 
     /// <summary>
-    /// Options are fetched with the create flag, but a value is written only when the option
-    /// already holds one, so a freshly created empty option stays empty.
+    /// Options are fetched with the create flag, and the current value is written to each option,
+    /// including a freshly created empty one.
     /// </summary>
     public override bool WriteDefaults(CyDialogDefaultsEventArgs eventArgs)
     {
@@ -246,46 +246,31 @@ namespace Brivelin.AECPlus.Elements.Beams
         opt = category.Options[@"dTupfe", true];
         if (opt != null)
         {
-          if (opt.Value != null)
-          {
-            opt.Value = mNode.GetParaDouble("Cut-CSecWidthBottom");
-          }
+          opt.Value = mNode.GetParaDouble("Cut-CSecWidthBottom");
         }
 
         opt = category.Options[@"dTupol", true];
         if (opt != null)
         {
-          if (opt.Value != null)
-          {
-            opt.Value = mNode.GetParaDouble("Cut-CSecHeightMiddle");
-          }
+          opt.Value = mNode.GetParaDouble("Cut-CSecHeightMiddle");
         }
 
         opt = category.Options[@"dLen", true];
         if (opt != null)
         {
-          if (opt.Value != null)
-          {
-            opt.Value = mNode.GetParaDouble("Part-LenX");
-          }
+          opt.Value = mNode.GetParaDouble("Part-LenX");
         }
 
         opt = category.Options[@"sName", true];
         if (opt != null)
         {
-          if (opt.Value != null)
-          {
-            opt.Value = mNode.Name;
-          }
+          opt.Value = mNode.Name;
         }
 
         opt = category.Options[@"Axis_Posture", true];
         if (opt != null)
         {
-          if (opt.Value != null)
-          {
-            opt.Value = this.AxisPosture;
-          }
+          opt.Value = this.AxisPosture;
         }
       }
       else
@@ -690,8 +675,7 @@ namespace Brivelin.AECPlus.Elements.Beams
     }
 
     /// <summary>
-    /// Returns true when reading throws, so a true result does not prove that the comment and flag
-    /// were filled in.
+    /// Returns false when reading throws, so the comment and flag are not reported as filled in.
     /// </summary>
     public bool GetComment(ref string comment, ref bool useInList)
     {
@@ -702,7 +686,7 @@ namespace Brivelin.AECPlus.Elements.Beams
       catch (Exception e)
       {
         Logging.Log(this, e.StackTrace, LoggingType.Error);
-        return true;
+        return false;
       }
     }
 
