@@ -129,7 +129,7 @@ namespace Brivelin.CyAEC.Elements
         return;
       }
 
-      AECProperties dest = (AECProperties)destination;
+      AECProperties dest = destination as AECProperties;
       if( dest == null )
       {
         throw new BaseArgumentException( "CopyValuesIncompatibleDataTypes", "destination");

@@ -53,9 +53,8 @@ namespace Brivelin.CyAEC.Model
 			if (destination == this)
 				return;
 
-			// A direct cast throws InvalidCastException for a wrong type before the null check is
-			// reached, so that check never fires for a non-null argument.
-			TerrainProperties tgt = (TerrainProperties)destination;
+			// A destination of a different type yields null and is rejected by the null check.
+			TerrainProperties tgt = destination as TerrainProperties;
 			if (tgt == null)
 				throw new BaseArgumentException("destination should be of type TerrainProperties", "destination");
 

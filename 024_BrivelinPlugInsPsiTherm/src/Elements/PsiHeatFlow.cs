@@ -80,7 +80,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 return;
             }
 
-            HeatFlowArrowProperties source = (HeatFlowArrowProperties)destination;
+            HeatFlowArrowProperties source = destination as HeatFlowArrowProperties;
 
             if (source == null)
             {
@@ -233,7 +233,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 return;
             }
 
-            HeatFlowColorProperties source = (HeatFlowColorProperties)destination;
+            HeatFlowColorProperties source = destination as HeatFlowColorProperties;
 
             if (source == null)
             {

@@ -97,9 +97,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 				return;
 			}
 
-			// The direct cast throws InvalidCastException for a wrong type before the null check
-			// can run.
-			PsiIsoProperties dest = (PsiIsoProperties)destination;
+			// A destination of a different type yields null and is rejected by the null check.
+			PsiIsoProperties dest = destination as PsiIsoProperties;
 			if (dest == null)
 			{
 				throw new BaseArgumentException(A.TF.L(52515), A.TF.L(26066));

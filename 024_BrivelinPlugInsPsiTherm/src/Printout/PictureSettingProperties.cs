@@ -661,9 +661,8 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
          // DisplayMode setter.
          if (destination == this)
             return;
-         // A direct cast is used here, so a destination of another type throws
-         // InvalidCastException at this line.
-         PictureSettingProperties destinationModel = (PictureSettingProperties)destination;
+         // A destination of a different type yields null and is rejected by the null check.
+         PictureSettingProperties destinationModel = destination as PictureSettingProperties;
          if (destinationModel == null)
             throw new BaseArgumentException("destination must be a PictureSetting instance", "destination");
          base.CopyValuesTo(destination);

@@ -119,9 +119,8 @@ namespace Brivelin.AECPlus.Elements.Beams
         return;
       }
 
-      // A direct cast throws InvalidCastException for a foreign type before the null check is
-      // reached; CopyValuesFrom uses "as" instead.
-      AECNcNodeElementProperties dest = (AECNcNodeElementProperties)destination;
+      // A destination of a different type yields null and is rejected by the null check.
+      AECNcNodeElementProperties dest = destination as AECNcNodeElementProperties;
       if (dest == null)
       {
         throw new BaseArgumentException(Res.strInvalidAbstractProperties, "destination");

@@ -186,9 +186,8 @@ namespace Brivelin.AECPlus.Elements.Beams
                 return;
             }
 
-            // This is a direct cast, so an incompatible type throws InvalidCastException here and
-            // the null check below does not run for that case.
-            BaseNcJointProperties destinationJointProps = (BaseNcJointProperties)destination;
+            // A destination of a different type yields null and is rejected by the null check.
+            BaseNcJointProperties destinationJointProps = destination as BaseNcJointProperties;
 
             if (destinationJointProps == null)
             {

@@ -114,8 +114,8 @@ namespace Brivelin.AECPlus.Elements.Beams
             {
                 return;
             }
-            // A direct cast throws for a different type before the null check is reached.
-            BaseSteelGirderProperties prop = (BaseSteelGirderProperties)destination;
+            // A destination of a different type yields null and is rejected by the null check.
+            BaseSteelGirderProperties prop = destination as BaseSteelGirderProperties;
             if (prop == null)
             {
                 throw new BaseArgumentException(C.SL.L(20190), C.SL.L(5058));
@@ -184,12 +184,20 @@ namespace Brivelin.AECPlus.Elements.Beams
                     this.mSize = "-";
                 }
 
-                // The stored user material is only looked up here, never added to this set; a
-                // default material is added only when no stored one exists.
+                // The stored user material replaces the materials of this set; a default material
+                // is used only when no stored one exists.
                 AECMaterial mat = AECManager.UserMaterials[categ.ItemName, this.BaseObjectSubType, 0];
                 if (mat == null)
                 {
                     mat = AECManager.MaterialDatabase.CreateMaterial(AECManager.MaterialDatabase.GetDefaultMaterialName("DefaultNC_MaterialName"), false, true);
+                }
+                if (mat != null)
+                {
+                    if (this.materials.Count > 0)
+                    {
+                        this.materials.DisposeVisuMaterials();
+                        this.materials.Clear();
+                    }
                     this.materials.Add(mat);
                 }
             }
@@ -212,15 +220,15 @@ namespace Brivelin.AECPlus.Elements.Beams
             CyConfigCategory categ = eventArgs.ConfigCategory;
             if (categ != null)
             {
-                // Passing true to the indexer is used with the option lookups; the value is still
-                // only overwritten when the option exists and already has a non-null value.
+                // Passing true to the indexer is used with the option lookups; the value is
+                // overwritten whenever the option exists.
                 CyConfigOption opt = categ.Options["Series", true];
-                if ((opt != null) && (opt.Value != null))
+                if (opt != null)
                 {
                     opt.Value = this.mSeries;
                 }
                 opt = categ.Options["Size", true];
-                if ((opt != null) && (opt.Value != null))
+                if (opt != null)
                 {
                     opt.Value = this.mSize;
                 }

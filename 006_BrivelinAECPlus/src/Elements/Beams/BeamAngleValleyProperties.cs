@@ -126,9 +126,8 @@ namespace Brivelin.AECPlus.Elements.Beams
                 return;
             }
 
-            // This is a direct cast, so a wrong type throws InvalidCastException here and the null
-            // check below never fires for it. CopyValuesFrom uses "as" instead.
-            BeamAngleValleyProperties dest = (BeamAngleValleyProperties)destination;
+            // A destination of a different type yields null and is rejected by the null check.
+            BeamAngleValleyProperties dest = destination as BeamAngleValleyProperties;
 
             if (dest == null)
             {

@@ -113,9 +113,8 @@ namespace Brivelin.AECPlus.Elements.Beams
             {
                 return;
             }
-            // A direct cast throws InvalidCastException for a different type before the null check
-            // is reached, so that check only sees non-null values here.
-            BeamDivideProperties prop = (BeamDivideProperties)destination;
+            // A destination of a different type yields null and is rejected by the null check.
+            BeamDivideProperties prop = destination as BeamDivideProperties;
             if (prop == null)
             {
                 throw new BaseArgumentException(C.SL.L(14492), C.SL.L(5058));

@@ -118,9 +118,8 @@ namespace Brivelin.AECPlus.Elements.Beams
                 return;
             }
 
-            // A direct cast throws InvalidCastException for another type, so the null check below
-            // never fires for a wrong type.
-            BeamTrimCutProperties destBeamTrimCut = (BeamTrimCutProperties)destination;
+            // A destination of a different type yields null and is rejected by the null check.
+            BeamTrimCutProperties destBeamTrimCut = destination as BeamTrimCutProperties;
             if (destBeamTrimCut == null)
             {
                 throw new BaseArgumentException("Destination must be a BeamTrimCut property", "destination");

@@ -154,9 +154,8 @@ namespace Brivelin.AECPlus.Elements.Drilling
             if (destination == this)
                 return;
 
-            // The cast after the null check throws on a wrong type, so the mismatch exception
-            // below is only a second guard.
-            DrillingBaseElementProperties d = (DrillingBaseElementProperties)destination;
+            // A destination of a different type yields null and is rejected by the null check.
+            DrillingBaseElementProperties d = destination as DrillingBaseElementProperties;
             if (d == null)
                 throw new BaseArgumentException( "Drilling_Exception_TypeMismatch", "destination" ); 
 

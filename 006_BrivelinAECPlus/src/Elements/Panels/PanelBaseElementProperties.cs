@@ -229,7 +229,7 @@ namespace Brivelin.AECPlus.Elements.Panels
             if (destination == this)
                 return;
 
-            PanelBaseElementProperties d = (PanelBaseElementProperties)destination;
+            PanelBaseElementProperties d = destination as PanelBaseElementProperties;
             if (d == null)
                 throw new BaseArgumentException("ArgumentException_TypeMismatch", "destination"); //$NON-NLS-1$ //$NON-NLS-2$
 

@@ -100,9 +100,8 @@ namespace Brivelin.AECPlus.Elements.Roof
                 return;
             }
 
-            // A direct cast throws InvalidCastException on a wrong type, so the null check after
-            // it only catches a null result, never a wrong type.
-            RoofOpeningProperties castedDest = (RoofOpeningProperties)destination;
+            // A destination of a different type yields null and is rejected by the null check.
+            RoofOpeningProperties castedDest = destination as RoofOpeningProperties;
 
             if (castedDest == null)
             {

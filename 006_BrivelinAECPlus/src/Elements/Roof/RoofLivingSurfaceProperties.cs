@@ -90,7 +90,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 return;
             }
 
-            RoofLivingSurfaceProperties aRoofLivingSurfaceProperties = (RoofLivingSurfaceProperties)destination;
+            RoofLivingSurfaceProperties aRoofLivingSurfaceProperties = destination as RoofLivingSurfaceProperties;
             if (aRoofLivingSurfaceProperties == null)
             {
                 throw new Brivelin.PrilaZo.BaseArgumentException(Brivelin.CyCore.B.BaseErr.mismatch_TypeOfTarget, "destination");

@@ -75,7 +75,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 return;
             }
 
-            RoofOuterSurfaceProperties aRoofOuterSurfaceProperties = (RoofOuterSurfaceProperties)destination;
+            RoofOuterSurfaceProperties aRoofOuterSurfaceProperties = destination as RoofOuterSurfaceProperties;
             if (aRoofOuterSurfaceProperties == null)
             {
                 throw new Brivelin.PrilaZo.BaseArgumentException(Brivelin.CyCore.B.BaseErr.mismatch_TypeOfTarget, "destination");

@@ -102,9 +102,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 		{
 			if (destination == null) throw new BaseArgumentNullException("destination");
 			if (destination == this) return;
-			// A direct cast throws InvalidCastException for a wrong type, so the null check after
-			// it is never reached.
-			BoundaryAreaProperties props = (BoundaryAreaProperties)destination;
+			// A destination of a different type yields null and is rejected by the null check.
+			BoundaryAreaProperties props = destination as BoundaryAreaProperties;
 			if (props == null)
 			{
 				throw new BaseArgumentException("strDestNotThisType", "destination");

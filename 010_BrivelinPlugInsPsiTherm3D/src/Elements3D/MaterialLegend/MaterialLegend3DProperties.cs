@@ -170,9 +170,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
             if( destination == null ) throw new BaseArgumentNullException( "destination" );
             if( destination == this ) return;
 
-            // A direct cast throws InvalidCastException for a wrong type, so the null check below
-            // only catches what the cast lets through.
-            MaterialLegend3DProperties p = (MaterialLegend3DProperties)destination;
+            // A destination of a different type yields null and is rejected by the null check.
+            MaterialLegend3DProperties p = destination as MaterialLegend3DProperties;
             if( p == null ) throw new BaseArgumentException( "Invalid type", "destination" );
 
             // Base values are copied first, then this class's own fields.

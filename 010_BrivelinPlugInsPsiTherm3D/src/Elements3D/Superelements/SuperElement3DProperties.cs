@@ -297,7 +297,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
             if (destination == this)
                 return;
 
-            SuperElement3DProperties sourceData = (SuperElement3DProperties)destination;
+            SuperElement3DProperties sourceData = destination as SuperElement3DProperties;
             if (sourceData == null)
                 throw new BaseArgumentException(A.CLL.L(46650), A.CLL.L(17534));
             base.CopyValuesTo(destination);

@@ -626,9 +626,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue
             {
                 return;
             }
-            // A direct cast throws InvalidCastException on a wrong type before the null check is
-            // reached.
-            UValueAreaProperties Destination = (UValueAreaProperties)destination;
+            // A destination of a different type yields null and is rejected by the null check.
+            UValueAreaProperties Destination = destination as UValueAreaProperties;
             if (Destination == null)
             {
                 throw new BaseArgumentException("Wrong type.", "destination");

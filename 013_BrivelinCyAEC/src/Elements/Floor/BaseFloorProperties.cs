@@ -236,9 +236,8 @@ namespace Brivelin.CyAEC.Elements.Floor
             {
                 return;
             }
-            // A cast is used here, so a wrong type throws InvalidCastException rather than
-            // reaching the null check.
-            BaseFloorProperties fl = (BaseFloorProperties) destination;
+            // A destination of a different type yields null and is rejected by the null check.
+            BaseFloorProperties fl = destination as BaseFloorProperties;
             if (fl == null)
             {
                 throw new BaseArgumentException(Localization.ModuleResources.Level2ExceptionMessage, "destination");

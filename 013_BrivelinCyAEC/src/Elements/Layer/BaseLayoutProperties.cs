@@ -399,7 +399,7 @@ namespace Brivelin.CyAEC.Elements.Layer
 				return;
 
 			// check for same type
-			BaseLayoutProperties dest = (BaseLayoutProperties)destination;
+			BaseLayoutProperties dest = destination as BaseLayoutProperties;
 			
 			if(dest == null)
 				throw new ArgumentException("BaseLayoutProperties - destination is not 'BaseLayoutProperties'", "destination");

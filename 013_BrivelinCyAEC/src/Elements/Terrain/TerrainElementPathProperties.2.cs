@@ -123,9 +123,8 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			if (destination == this)
 				return;
 
-			// A direct cast throws InvalidCastException for the wrong type, so the null check
-			// after it only matters if the cast itself yields null.
-			TerrainElementPathProperties dstProps = (TerrainElementPathProperties) destination;
+			// A destination of a different type yields null and is rejected by the null check.
+			TerrainElementPathProperties dstProps = destination as TerrainElementPathProperties;
 			if (dstProps == null)
 				throw new BaseArgumentException(A.PP.L(46817), A.PP.L(4369));
 

@@ -107,8 +107,8 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			if (destination == this)
 				return;
 
-			// A direct cast throws for the wrong type before the null check is reached.
-			TerrainElementTerraceProperties dstProps = (TerrainElementTerraceProperties) destination;
+			// A destination of a different type yields null and is rejected by the null check.
+			TerrainElementTerraceProperties dstProps = destination as TerrainElementTerraceProperties;
 			if (dstProps == null)
 				throw new BaseArgumentException(A.PP.L(47139), A.PP.L(4369));
 

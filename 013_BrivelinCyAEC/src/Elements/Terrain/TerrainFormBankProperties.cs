@@ -121,7 +121,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			if (destination == (CyDialogData)this)  // NOP if we are being assigned to ourself...
 				return;
 
-			TerrainFormBankProperties dest = (TerrainFormBankProperties)destination;
+			TerrainFormBankProperties dest = destination as TerrainFormBankProperties;
 			if (dest == null)
 				throw new CyUtil.BaseArgumentException("Destination dialog data is not compatible with type TerrainFormBank", "destination");
 

@@ -112,9 +112,8 @@ namespace Brivelin.CyAEC.Elements.Terrain
 				throw new BaseArgumentNullException("destination");
 			if( destination == this )
 				return;
-			// A direct cast throws InvalidCastException for a wrong type before the null check can
-			// run, so that check never fires.
-			TerrainFormDrainProperties d = (TerrainFormDrainProperties)destination;
+			// A destination of a different type yields null and is rejected by the null check.
+			TerrainFormDrainProperties d = destination as TerrainFormDrainProperties;
 			if( d == null )
 				throw new BaseArgumentException("Unexpected type.", "destination");
 			base.CopyValuesTo (destination);

@@ -106,9 +106,8 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 			if (destination == this)
 				return;
 
-			// This is a direct cast, so a destination of another type throws InvalidCastException
-			// here; the null check below only meets values that are already null.
-			TerrainFormHillProperties dest = (TerrainFormHillProperties) destination;
+			// A destination of a different type yields null and is rejected by the null check.
+			TerrainFormHillProperties dest = destination as TerrainFormHillProperties;
 
 			if (dest == null)
 				 throw new BaseArgumentException("regExecutable must of type ToboBaseRegularSolid", "destination");

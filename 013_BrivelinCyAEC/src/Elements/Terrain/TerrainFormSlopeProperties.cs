@@ -123,7 +123,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			// Copying onto itself would be a no-op, so the call returns early.
 			if (destination == this)
 				return;
-			TerrainFormSlopeProperties dest = (TerrainFormSlopeProperties) destination;
+			TerrainFormSlopeProperties dest = destination as TerrainFormSlopeProperties;
 			if (dest == null)
 				throw new BaseArgumentException ("TerrainFormSlope.TerrainFormSlopeProperties.CopyValuesTo(CyDialogData destination)", "destination");
 

@@ -106,9 +106,8 @@ namespace DortaRo.Elements.BarElements
       if (destination == this)
         return;
 
-      // This is a hard cast, so a wrong type throws InvalidCastException here and the null check
-      // below never sees it.
-      BarNcBaseProperties dest = (BarNcBaseProperties)destination;
+      // A destination of a different type yields null and is rejected by the null check.
+      BarNcBaseProperties dest = destination as BarNcBaseProperties;
       if (dest == null)
       {
         throw new BaseArgumentException(Resources.Strings.badTypeExceptionString, "destination");

@@ -129,7 +129,7 @@ namespace DortaRo.Elements.Edit
 			if (destination == this)
 				return;
 
-			TrimCutProperties typedDestination = (TrimCutProperties)destination;
+			TrimCutProperties typedDestination = destination as TrimCutProperties;
 			if (typedDestination == null)
 				throw new BaseArgumentException("destination", "destination");
 

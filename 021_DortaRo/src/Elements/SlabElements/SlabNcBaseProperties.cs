@@ -125,9 +125,8 @@ namespace DortaRo.Elements.SlabElements
             // Copying onto itself is a no-op, so the node is not cloned over itself.
             if (destination == this)
                 return;
-            // A direct cast throws InvalidCastException for a wrong type before the null check is
-            // reached, so the null check only catches what the cast lets through.
-            SlabNcBaseProperties destWallData = (SlabNcBaseProperties)destination;
+            // A destination of a different type yields null and is rejected by the null check.
+            SlabNcBaseProperties destWallData = destination as SlabNcBaseProperties;
             if (destWallData == null)
                 throw new BaseArgumentException("destination must be SlabNcBaseProperties", "destination");
             // Base values are copied before the slab values, so the slab fields and the cloned

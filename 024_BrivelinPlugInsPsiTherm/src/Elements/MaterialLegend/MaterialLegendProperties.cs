@@ -163,9 +163,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
                 return; //has been already copied.
             }
 
-            // A direct cast throws InvalidCastException for a different type instead of yielding
-            // null, so the null check below is reached only in theory.
-            MaterialLegendProperties destSp = (MaterialLegendProperties)destination;
+            // A destination of a different type yields null and is rejected by the null check.
+            MaterialLegendProperties destSp = destination as MaterialLegendProperties;
             if (destSp == null)
             {
                 throw new BaseArgumentException(GUIMessages.MESSAGE_CANT_CAST_TO, GUIMessages.MESSAGE_SINGLE_VALUE_DESTINATION);

@@ -514,9 +514,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
 			{	// Don't copy in case the both Objects are the same instance
 				return;
 			}
-			// The cast throws when the type is wrong, so this null check only catches a null
-			// destination.
-			SuperElementBaseProperties dest = (SuperElementBaseProperties)destination;
+			// A destination of a different type yields null and is rejected by the null check.
+			SuperElementBaseProperties dest = destination as SuperElementBaseProperties;
 			if (dest == null)
 			{
 				throw (new BaseArgumentException("invalidArgTypeOrNoBaseObject", "destination"));

@@ -102,9 +102,8 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             {
                 return;
             }
-            // A wrong type throws InvalidCastException here, so the null check never catches a
-            // type mismatch.
-            EnevCeilingProperties dest = (EnevCeilingProperties)destination;
+            // A destination of a different type yields null and is rejected by the null check.
+            EnevCeilingProperties dest = destination as EnevCeilingProperties;
             if (dest == null)
             {
                 throw new BaseArgumentException(Localization.ModuleResources.Level2ExceptionMessage, "destination");

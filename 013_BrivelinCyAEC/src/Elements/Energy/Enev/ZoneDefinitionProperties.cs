@@ -178,9 +178,8 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
                 return;
             }
 
-            // The direct cast throws InvalidCastException for a wrong type and never yields null,
-            // so the null check below cannot fire for a non-null destination.
-            ZoneDefinitionProperties zoneDefProp = (ZoneDefinitionProperties)destination;
+            // A destination of a different type yields null and is rejected by the null check.
+            ZoneDefinitionProperties zoneDefProp = destination as ZoneDefinitionProperties;
             if (zoneDefProp == null)
             {
                 throw new BaseArgumentException("destination is of invalid type; Should be of type property",

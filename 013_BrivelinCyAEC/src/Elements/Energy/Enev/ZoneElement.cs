@@ -1075,9 +1075,8 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             if (destination == this)
                 return;
 
-            // A wrong type makes the cast throw InvalidCastException; the null check below is
-            // never reached for a non-null destination.
-            ZoneProperties target = (ZoneProperties)destination;
+            // A destination of a different type yields null and is rejected by the null check.
+            ZoneProperties target = destination as ZoneProperties;
             if (target == null)
                 throw new BaseArgumentException("The destination has the wrong datatype, it is not an EnevProperties", "destination");
             #endregion assertions

@@ -52,7 +52,7 @@ namespace Brivelin.CyAEC.Controls.OpeningConstruction
 			if (destination == this)
 				return;
 
-			BaseBarProperties destProps = (BaseBarProperties)destination;
+			BaseBarProperties destProps = destination as BaseBarProperties;
 			if (destProps == null) 
 				throw new BaseArgumentException( A.PP.L(0x13360), A.PP.L(0x1111) );
 
