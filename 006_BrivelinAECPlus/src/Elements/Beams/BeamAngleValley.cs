@@ -448,11 +448,11 @@ namespace Brivelin.AECPlus.Elements.Beams
                         SwapPlanes(ref nPlane1, ref nPlane2);
                     }
 
-                    // Both sides of this condition test h2, so a zero thickness1 does not skip the
-                    // block. Each rafter height is turned into a vertical depth by dividing by
+                    // The block runs when either rafter thickness is non-zero. Each rafter height
+                    // is turned into a vertical depth by dividing by
                     // cos(pitch), then scaled by the cosine of the beam slope. Example: thickness
                     // 0.2 at a 45° pitch gives 0.283; on an edge rising at 30° this becomes 0.245.
-                    if (Math.Abs(h2) > 0.001 && Math.Abs(h2) > 0.001)
+                    if (Math.Abs(h1) > 0.001 || Math.Abs(h2) > 0.001)
                     {
                         pitch1 = PlanePN.Pitch(plane1.Normal);
                         pitch2 = PlanePN.Pitch(plane2.Normal);
@@ -537,9 +537,9 @@ namespace Brivelin.AECPlus.Elements.Beams
                     }
 
 
-                    if (Math.Abs(h2) > 0.001)
+                    if (Math.Abs(h1) > 0.001 || Math.Abs(h2) > 0.001)
                     {
-                        if (Math.Abs(h2) > 0.001)
+                        if (Math.Abs(h1) > 0.001 || Math.Abs(h2) > 0.001)
                         {
                             pitch1 = PlanePN.Pitch(plane1.Normal);
                             pitch2 = PlanePN.Pitch(plane2.Normal);
