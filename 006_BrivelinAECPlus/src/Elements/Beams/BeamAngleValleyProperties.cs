@@ -246,30 +246,30 @@ namespace Brivelin.AECPlus.Elements.Beams
         }
 
         /// <summary>
-        /// The true argument lets the lookup create the option. An option whose Value is null is
-        /// still not written, so a newly created option may stay empty.
+        /// The true argument lets the lookup create the option, and each option gets its flag
+        /// written, including a newly created one.
         /// </summary>
         public override bool WriteDefaults(CyDialogDefaultsEventArgs eventArgs)
         {
             try
             {
-                // The base result is not used; only a missing category or an exception gives
+                // A failed base write, a missing category or an exception gives
                 // false.
                 bool res = base.WriteDefaults(eventArgs);
-                bool result = true;
+                bool result = res;
                 CyConfigCategory config = eventArgs.ConfigCategory;
                 if (config != null)
                 {
                     CyConfigOption option = config.Options[GroundMoveOption, true];
-                    if (option != null && option.Value != null)
+                    if (option != null)
                         option.Value = this.GroundMove;
 
                     option = config.Options[DeepMoveOption, true];
-                    if (option != null && option.Value != null)
+                    if (option != null)
                         option.Value = this.DeepMove;
 
                     option = config.Options[BotGrooveOption, true];
-                    if (option != null && option.Value != null)
+                    if (option != null)
                         option.Value = this.BotGroove;
                 }
                 else
