@@ -187,13 +187,13 @@ namespace Brivelin.AECPlus.Elements.Beams
         RayXYZArray axisList;
         axisList = new RayXYZArray();
         // Profile 0 is the first batten; every later profile yields one regular batten axis along
-        // local x, lifted by the roof distance.
+        // local x, lifted by the roof distance when its box is placed.
         for (int i = 1; i < battenProfil.Count; ++i)
         {
           Vector2 vert;
 
           vert = battenProfil[i].Points[0];
-          axisList.Add(new RayXYZ(0, vert.x + minx, vert.y + miny, 1, 0, 0));
+          axisList.Add(new RayXYZ(0, vert.x + minx, vert.y, 1, 0, 0));
         }
 
         Poly3List surfaces = lond.tempLocalSurfaceList;
@@ -328,11 +328,10 @@ namespace Brivelin.AECPlus.Elements.Beams
           // With startY 3.0, minDraggY 1.0 and LathingDistance 0.35, (2.0 / 0.35) truncates to 5,
           // so 6 battens are laid.
           int lathCount = (int)((startY - minDraggY) / battens.LathingDistance) + 1;
-          // If lathCount is not positive, axisList still holds the clipped regular axes from above
-          // and they are built as boxes a second time.
+          // If lathCount is not positive, no extra battens are laid.
+          axisList = new RayXYZArray();
           if (lathCount > 0)
           {
-            axisList = new RayXYZArray();
             double y = startY;
             for (int i = 0; i < lathCount; ++i)
             {
