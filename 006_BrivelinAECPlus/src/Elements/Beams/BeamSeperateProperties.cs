@@ -408,12 +408,18 @@ namespace Brivelin.AECPlus.Elements.Beams
                         RayXYZ ray = new RayXYZ(true, guide.P1, guide.P2);
 
                         // Finite guides are extended by 1000 at both ends so a guide ending just
-                        // short of a beam still crosses it.
-                        if (!guide.Endless)
+                        // short of a beam still crosses it. Endless guides are extended far enough
+                        // to reach every input beam axis.
+                        double reach = 1000;
+                        if (guide.Endless)
+                        {
+                            foreach (RayXYZ beamRay in toBeSeperatedRays)
+                                reach = Math.Max(reach, (beamRay.Org - ray.Org).Length + beamRay.Dir.Length);
+                        }
                         {
                             Vector3 toVectorDir = Vector3.Normalize(ray.Dir);
-                            Vector3 toVectorOrg = ray.Org - (toVectorDir * 1000);
-                            Vector3 toVectorEnd = ray.End + (toVectorDir * 1000);
+                            Vector3 toVectorOrg = ray.Org - (toVectorDir * reach);
+                            Vector3 toVectorEnd = ray.End + (toVectorDir * reach);
                             ray = new RayXYZ(true, toVectorOrg, toVectorEnd);
                         }
 
@@ -449,7 +455,7 @@ namespace Brivelin.AECPlus.Elements.Beams
         /// </summary>
         private static void CopyTo(BeamSeperateProperties To, BeamSeperateProperties From)
         {
-            To.m_outputList = new List<SeperatedNcBeam>(From.m_outputList);
+            To.m_outputList = From.m_outputList == null ? null : new List<SeperatedNcBeam>(From.m_outputList);
             To.m_seperateList = From.m_seperateList;
         }
 
