@@ -74,6 +74,9 @@ namespace Brivelin.AECPlus.Elements.Beams
             {
                 this.refPoints = source.refPoints;
             }
+
+            this.addCut = source.addCut;
+            this.distance = source.distance;
         }
         #endregion
 
