@@ -199,8 +199,8 @@ namespace Brivelin.AECPlus.Elements.Beams
                     cgOption = cgCategory.Options["CutAlong", true];
 
                     // Requesting the option with true is expected to supply an entry. The value is
-                    // only written when the option and its current value are both non-null.
-                    if (cgOption != null && cgOption.Value != null)
+                    // only written when the option is non-null.
+                    if (cgOption != null)
                     {
                         cgOption.Value = this.CutAlong;
                     }
@@ -208,7 +208,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                     // EditionHeight-Default.
                     cgOption = cgCategory.Options["EditionHeight", true];
 
-                    if (cgOption != null && cgOption.Value != null)
+                    if (cgOption != null)
                     {
                         cgOption.Value = this.EditionHeight;
                     }
