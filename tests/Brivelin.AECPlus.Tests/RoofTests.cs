@@ -8,6 +8,7 @@ using Brivelin.CyAEC.Tests;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyMath;
+using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyNcStruct.Lib3D;
 using Xunit;
@@ -248,6 +249,28 @@ namespace Brivelin.AECPlus.Tests
             divider.mBeamWidth = divider.mBeamWidthLeft = divider.mBeamWidthRight = 0.1;
 
             Assert.Single(divider.GetAxisDists());
+        }
+
+        [Fact]
+        public void FixedOuterBeamsAtAFixedSpacingStayOnTheLimits()
+        {
+            // 4 m between the limits, beams 0.1 wide 0.75 apart, centred (the defaults): the fixed
+            // first and last axes stay half a beam inside the limits; only the inner beams take the
+            // 0.15 left over
+            DoubleCollection dists = new ParamDivideInvariable().GetAxisDists();
+
+            Assert.Equal(0.05, dists[0].Value, 9);
+            Assert.Equal(0.875, dists[1].Value, 9);
+            Assert.Equal(3.95, dists[dists.Count - 1].Value, 9);
+        }
+
+        [Fact]
+        public void BeamSeparationDataCopiesBeforeAnySeparation()
+        {
+            BeamSeperateProperties copy = new BeamSeperateProperties();
+            copy.CopyValuesFrom(new BeamSeperateProperties());
+
+            Assert.Null(copy.ObjectsBuffer);
         }
     }
 }

@@ -114,7 +114,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             //Platz ausrechnen
             int numBeams = (int)mCntBeams;
             // Worked example: a span of 4.0 with AxisMeasure 0.75 and no preset count gives 5 gaps
-            // of 3.75 in total, leaving 0.25 spare. Middle alignment shifts everything by 0.125.
+            // of 3.75 in total, leaving 0.25 spare. Middle alignment shifts the inner beams by 0.125.
             double space = endPos - startPos;
             // The count is written back to mCntBeams at the end, so after the first call this
             // branch is only taken again if the count is reset below 1.
@@ -155,11 +155,12 @@ namespace Brivelin.AECPlus.Elements.Beams
                     found = empty;
                     break;
             }
+            double fixStartPos = startPos;
             startPos += found;
 
             //Balken reinschreiben
             if (this.mFixStart) //Startposition mit reinschreiben
-                colPositions.Add(startPos);
+                colPositions.Add(fixStartPos);
 
             // Only the inner positions 1 to numBeams-1 are written here. Position 0 and position
             // numBeams are added only when the matching end is fixed.
@@ -171,10 +172,10 @@ namespace Brivelin.AECPlus.Elements.Beams
                     colPositions.Add(pos);
                 }
 
-            // The last position is numBeams spacings after the aligned start. It is not the end
-            // limit itself.
+            // The last position is the corrected end limit itself, so a fixed last beam stays
+            // flush with the limit.
             if (this.mFixEnd)  //Endposition mit reinschreiben
-                colPositions.Add(startPos + numBeams * this.AxisMeasure);
+                colPositions.Add(endPos);
 
             //aktuelle Balkenzahl festhalten
             mCntBeams = colPositions.Count;
