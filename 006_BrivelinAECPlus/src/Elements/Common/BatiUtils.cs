@@ -60,40 +60,36 @@ namespace Brivelin.AECPlus.Elements.Common
 
         #region write
         /// <summary>
-        /// The option is looked up with the create flag. The value is written only when the option
-        /// already holds a non-null value, so a fresh option with a null value stays unset.
+        /// The option is looked up with the create flag. The value is written whether or not the
+        /// option already holds a value.
         /// </summary>
         public static void WriteDef(Brivelin.PrilaZo.Configuration.CyConfigCategory configCategory, string name, string defVal)
         {
             Brivelin.PrilaZo.Configuration.CyConfigOption item = configCategory.Options[name, true];
             if (item == null)
                 return;
-            if (item.Value != null)
-            { item.Value = defVal; return; }
+            item.Value = defVal;
         }
         public static void WriteDef(Brivelin.PrilaZo.Configuration.CyConfigCategory configCategory, string name, double defVal)
         {
             Brivelin.PrilaZo.Configuration.CyConfigOption item = configCategory.Options[name, true];
             if (item == null)
                 return;
-            if (item.Value != null)
-            { item.Value = defVal; return; }
+            item.Value = defVal;
         }
         public static void WriteDef(Brivelin.PrilaZo.Configuration.CyConfigCategory configCategory, string name, bool defVal)
         {
             Brivelin.PrilaZo.Configuration.CyConfigOption item = configCategory.Options[name, true];
             if (item == null)
                 return;
-            if (item.Value != null)
-            { item.Value = defVal; return; }
+            item.Value = defVal;
         }
         public static void WriteDef(Brivelin.PrilaZo.Configuration.CyConfigCategory configCategory, string name, int defVal)
         {
             Brivelin.PrilaZo.Configuration.CyConfigOption item = configCategory.Options[name, true];
             if (item == null)
                 return;
-            if (item.Value != null)
-            { item.Value = defVal; return; }
+            item.Value = defVal;
         }
         #endregion
         #endregion
