@@ -420,7 +420,7 @@ namespace Brivelin.AECPlus.Elements.Common
 				AECNcNodeElementProperties properties = this.Data as AECNcNodeElementProperties;
 				if (properties != null)
 				{
-					if (this.panelGeometricalData.Enabled)
+					if (this.panelGeometricalData.Enabled && !this.updatingDialogData)
 					{
 						// The sender is a checked button of this group, so the index is between 0
 						// and 8 here.
