@@ -127,9 +127,9 @@ namespace Brivelin.AECPlus.Elements.Common
                 if (m == null)
                 {
                     m = AECManager.MaterialDatabase.CreateMaterial(AECManager.MaterialDatabase.GetDefaultMaterialName(Resource.strBeamDialogDefaults), false, true);
-
-                    int i = this.materials.Add(m);
                 }
+
+                int i = this.materials.Add(m);
             }
             else
                 read = false;
@@ -193,15 +193,14 @@ namespace Brivelin.AECPlus.Elements.Common
                 else
                     return AECMaterial.Default;
             }
-            // On an empty list the assigned value is ignored and a clone of the default material
-            // is added instead; a second assignment is needed to store the value.
+            // On an empty list the assigned value is added as the first material.
             set
             {
                 if (this.Materials.Count > 0)
                     this.Materials[0] = value;
                 else
                 {
-                    int i = this.Materials.Add((AECMaterial.Default.Clone()) as AECMaterial);
+                    int i = this.Materials.Add(value as AECMaterial);
                 }
             }
         }
