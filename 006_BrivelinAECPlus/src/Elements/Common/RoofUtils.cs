@@ -204,7 +204,14 @@ namespace Brivelin.AECPlus.Elements.Common
                                     // the crease list.
                                     newDNAPurlin.CopyValuesFrom(dnaPurlin);
 
-                                    int lg = RoofCrease.CreaseProperties.Data.Purlins.Add(newDNAPurlin);
+                                    if (lineIndex >= 0 && lineIndex <= RoofCrease.CreaseProperties.Data.Purlins.Count)
+                                    {
+                                        ((System.Collections.IList)RoofCrease.CreaseProperties.Data.Purlins).Insert(lineIndex, newDNAPurlin);
+                                    }
+                                    else
+                                    {
+                                        int lg = RoofCrease.CreaseProperties.Data.Purlins.Add(newDNAPurlin);
+                                    }
                                 }
                             }
                         }
