@@ -53,13 +53,11 @@ namespace Brivelin.AECPlus.Elements.Common
         }
 
         /// <summary>
-        /// The finalizer is a fallback only; it runs on the finalizer thread at an unknown time, so
-        /// CloseEntry should be called explicitly.
+        /// The finalizer runs on the finalizer thread at an unknown time and does not close the
+        /// entry, so CloseEntry must be called explicitly.
         /// </summary>
-        ~TreeUndoEntry ()  //close up the entry if we went out of scope and forget to do it
+        ~TreeUndoEntry ()  //the undo manager must not be touched from the finalizer thread
         {
-            if (!closed)
-                CloseEntry();   //virtual function does not work well in destructor, so will not allow derivation anyway
         }
 
         //borrowed from AECManager for use
