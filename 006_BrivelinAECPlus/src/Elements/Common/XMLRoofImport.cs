@@ -3,6 +3,7 @@ using Brivelin;
 using Brivelin.AECPlus;
 using System.Collections.Generic;
 using System.Diagnostics;
+using System.Globalization;
 using System.Windows.Forms;
 using System.Xml;
 using CyUtil = Brivelin.PrilaZo;
@@ -218,10 +219,10 @@ namespace Brivelin.AECPlus.Elements.Common
                                 double z = 0;
                                 XmlNode aX = cNode.Attributes.GetNamedItem("X");
                                 if (aX != null)
-                                    x = double.Parse(aX.Value);
+                                    x = double.Parse(aX.Value, CultureInfo.InvariantCulture);
                                 XmlNode aY = cNode.Attributes.GetNamedItem("Y");
                                 if(aY != null)
-                                    y = double.Parse(aY.Value);
+                                    y = double.Parse(aY.Value, CultureInfo.InvariantCulture);
                                 // A vertex is added only when its section was built, so vertex
                                 // indices stay in step with finalSecList.
                                 int xx = poly.Points.Add(new CyMath.Vector3(x, y, z));
@@ -328,21 +329,21 @@ namespace Brivelin.AECPlus.Elements.Common
                 // Start and End Point parameters
                 XmlNode sX = node.Attributes.GetNamedItem("StartPointX");
                 if (sX != null)
-                    startPoint.x = double.Parse(sX.Value);
+                    startPoint.x = double.Parse(sX.Value, CultureInfo.InvariantCulture);
                 XmlNode sY = node.Attributes.GetNamedItem("StartPointY");
                 if (sY != null)
-                    startPoint.y = double.Parse(sY.Value);
+                    startPoint.y = double.Parse(sY.Value, CultureInfo.InvariantCulture);
                 XmlNode eX = node.Attributes.GetNamedItem("EndPointX");
                 if (eX != null)
-                    endPoint.x = double.Parse(eX.Value);
+                    endPoint.x = double.Parse(eX.Value, CultureInfo.InvariantCulture);
                 XmlNode eY = node.Attributes.GetNamedItem("EndPointY");
                 if (eY != null)
-                    endPoint.y = double.Parse(eY.Value);
+                    endPoint.y = double.Parse(eY.Value, CultureInfo.InvariantCulture);
 
                 XmlNode wThickness = node.Attributes.GetNamedItem("Thickness");
                 if(wThickness != null)
                 {
-                    double wThick = double.Parse(wThickness.Value);
+                    double wThick = double.Parse(wThickness.Value, CultureInfo.InvariantCulture);
                 }
 
                 XmlNode wOrientation = node.Attributes.GetNamedItem("Orientation");
@@ -487,13 +488,13 @@ namespace Brivelin.AECPlus.Elements.Common
 
                 XmlNode ohg = node.Attributes.GetNamedItem("Ovhg");
                 if (ohg != null)
-                    ovhg = double.Parse(ohg.Value);
+                    ovhg = double.Parse(ohg.Value, CultureInfo.InvariantCulture);
                 XmlNode pitch = node.Attributes.GetNamedItem("Pitch");
                 if (pitch != null)
-                    ptch = double.Parse(pitch.Value);
+                    ptch = double.Parse(pitch.Value, CultureInfo.InvariantCulture);
                 XmlNode height = node.Attributes.GetNamedItem("Height");
                 if (height != null)
-                    hght = double.Parse(height.Value);
+                    hght = double.Parse(height.Value, CultureInfo.InvariantCulture);
 
                 BatiRoof.Crease newCrease = new BatiRoof.Crease(section);
                 if(templateCrease0 != null)
@@ -605,13 +606,13 @@ namespace Brivelin.AECPlus.Elements.Common
 
                 XmlNode att_sX = node.Attributes.GetNamedItem("X");
                 if (att_sX != null)
-                    sX = double.Parse(att_sX.Value);
+                    sX = double.Parse(att_sX.Value, CultureInfo.InvariantCulture);
                 XmlNode att_sY = node.Attributes.GetNamedItem("Y");
                 if (att_sY != null)
-                    sY = double.Parse(att_sY.Value);
+                    sY = double.Parse(att_sY.Value, CultureInfo.InvariantCulture);
                 XmlNode att_angle = node.Attributes.GetNamedItem("Angle");
                 if (att_angle != null)
-                    angle = double.Parse(att_angle.Value);
+                    angle = double.Parse(att_angle.Value, CultureInfo.InvariantCulture);
                 XmlNode att_pType = node.Attributes.GetNamedItem("PointType");
                 if (att_pType != null)
                     pType = int.Parse(att_pType.Value);
