@@ -306,40 +306,39 @@ namespace Brivelin.AECPlus.Elements.Drilling
             CyConfigCategory configCategory = eventArgs.ConfigCategory;
             if (configCategory != null)
             {
-                // Options are created if absent, but a value is written only when the option
-                // already holds a non-null value.
+                // Options are created if absent, and the current value is written to each one.
                 CyConfigOption option = configCategory.Options[ "drillingDiameter", true ];
-                if( option != null && option.Value != null )
+                if( option != null )
                     option.Value = this.drillingDiameter;
 
 
                 option = configCategory.Options[ "withDrillingDepthLimit", true ];
-                if( option != null && option.Value != null )
+                if( option != null )
                     option.Value = this.withDrillingDepthLimit;
                 
                 option = configCategory.Options[ "drillingDepth", true ];
-                if( option != null && option.Value != null )
+                if( option != null )
                     option.Value = this.drillingDepth;
 
                 option = configCategory.Options[ "drillingMinDepth", true ];
-                if( option != null && option.Value != null )
+                if( option != null )
                     option.Value = this.drillingMinDepth;
                 
 
                 option = configCategory.Options[ "withDepression", true ];;
-                if( option != null && option.Value != null )
+                if( option != null )
                     option.Value = this.withDepression;
 
                 option = configCategory.Options[ "depressionPositions", true ];
-                if( option != null && option.Value != null )
+                if( option != null )
                     option.Value = this.depressionPositions;
 
                 option = configCategory.Options[ "depressionDiameter", true ];
-                if( option != null && option.Value != null )
+                if( option != null )
                     option.Value = this.depressionDiameter;
 
                 option = configCategory.Options[ "depressionDepth", true ];
-                if( option != null && option.Value != null )
+                if( option != null )
                     option.Value = this.depressionDepth;
             }
             else
