@@ -182,15 +182,12 @@ namespace Brivelin.AECPlus.Elements.Panels
             try
             {
                 // The second argument asks the options collection to create the entry if absent;
-                // the value is then written only when it is non-null.
+                // the value is then written to it.
                 CyConfigOption option = configCategory.Options[propertyName, true];
                 if (option != null)
                 {
-                    if (option.Value != null)
-                    {
-                        option.Value = val;
-                        return true;
-                    }
+                    option.Value = val;
+                    return true;
                 }
                 return false;
             }
