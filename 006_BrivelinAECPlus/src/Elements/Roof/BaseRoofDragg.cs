@@ -408,7 +408,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
     {
       double THR = .0001;
       double prePos = 0;
-      double posInRow = 0;
+      double posInRow = double.MaxValue;
       // search in all distances from tiles
       DoubleCollection distances = tileSep.TileProperties.GetAxisDists();
 
@@ -429,8 +429,8 @@ namespace Brivelin.AECPlus.Elements.Roof {
 
       }
 
-      // If no distance lies above pos, posInRow stays 0. Then pos - prePos is not greater than
-      // posInRow - pos unless pos is negative, so prePos is returned.
+      // If no distance lies above pos, posInRow stays double.MaxValue. Then pos - prePos is not
+      // greater than posInRow - pos, so prePos is returned.
       foreach (DoubleObject axisPos in distances)
       {
         if (Util.Abs(axisPos.Value - pos) < THR)
