@@ -612,14 +612,20 @@ namespace Brivelin.AECPlus.Elements.Beams
             // View managers may be turned off by this call. They are turned back on only when it
             // reports that it did so.
             bool viewMansDisabled = BatiUtils.GetDisableAllViewMans(doc);
-            // The shape is taken out of the document, rebuilt, and put back, in that order, so
-            // that views pick up the new solids.
-            roofShape.RemoveTreeFromDocument(TreeArgs.defaultTreeArgs);
-            roofShape.ConstructSolidGeometryEx(true, true);
-            roofShape.InsertTreeToDocument(TreeArgs.defaultTreeArgs, foil, true);
-            if (viewMansDisabled)
+            try
             {
-                doc.EnableAllViewMans(true);
+                // The shape is taken out of the document, rebuilt, and put back, in that order, so
+                // that views pick up the new solids.
+                roofShape.RemoveTreeFromDocument(TreeArgs.defaultTreeArgs);
+                roofShape.ConstructSolidGeometryEx(true, true);
+                roofShape.InsertTreeToDocument(TreeArgs.defaultTreeArgs, foil, true);
+            }
+            finally
+            {
+                if (viewMansDisabled)
+                {
+                    doc.EnableAllViewMans(true);
+                }
             }
         }
 

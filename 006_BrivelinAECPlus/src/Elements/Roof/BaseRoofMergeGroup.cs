@@ -458,6 +458,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 				return false;
 			}
 			CyProgressDialog progressdlg = null;
+			bool busy = false;
 			try
 			{
 				BaseRoofShape oldRoof = null;
@@ -485,7 +486,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
 				int progressCount = 9;
 				progressdlg.OverallMaximum = progressCount;
-				bool busy = BatiUtils.GetDisableAllViewMans(this.Document);
+				busy = BatiUtils.GetDisableAllViewMans(this.Document);
 				progressdlg.OverallValue++;
 				BFoil foil = this.Foil;
 
@@ -527,10 +528,6 @@ namespace Brivelin.AECPlus.Elements.Roof
 				progressdlg.OverallValue++;
 				bool changed = ModifyWalls();
 				progressdlg.OverallValue++;
-				if (busy)
-				{
-					this.Document.EnableAllViewMans(true);
-				}
 				progressdlg.OverallValue++;
 				return true;
 			}
@@ -541,6 +538,10 @@ namespace Brivelin.AECPlus.Elements.Roof
 			}
 			finally
 			{
+				if (busy)
+				{
+					this.Document.EnableAllViewMans(true);
+				}
 				if (null != progressdlg)
 				{
 					progressdlg.Close();

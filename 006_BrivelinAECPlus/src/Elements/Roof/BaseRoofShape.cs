@@ -635,6 +635,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             CyGUI.CyProgressDialog progressDialog  = null;
             
             bool clippOn                            = AECManager.DisableClipping();
+            bool cooling                            = false;
             try
             {
                 // A roof inside a merge group hands the replace to the group, so the whole group
@@ -667,7 +668,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
                 progressDialog.OverallMaximum       = overallMax;
 
-                bool cooling                       = BatiUtils.GetDisableAllViewMans( this.Document);
+                cooling                            = BatiUtils.GetDisableAllViewMans( this.Document);
 
                 progressDialog.OverallValue++;
                 // The tree is taken out of the document before the recompute and put back
@@ -698,8 +699,6 @@ namespace Brivelin.AECPlus.Elements.Roof
                 bool overallBool                = this.UpdateWalls();
                 progressDialog.OverallValue++;
             
-                if ( cooling)
-                    this.Document.EnableAllViewMans( true);
                 progressDialog.OverallValue++;
 
 
@@ -712,6 +711,8 @@ namespace Brivelin.AECPlus.Elements.Roof
             }
             finally
             {
+                if ( cooling)
+                    this.Document.EnableAllViewMans( true);
                 if ( progressDialog != null)
                 {
                     progressDialog.Close();
