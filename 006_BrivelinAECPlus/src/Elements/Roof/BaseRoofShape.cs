@@ -2361,7 +2361,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             GarmeZoLayerProperties c1LayerProp   = new GarmeZoLayerProperties();
             roofDoubleLayer                     = GarmeZoStyle.CreateLayer( this.Roof, layerDistances, c1LayerProp);    
 
-            for ( int i = 0; i < roofDoubleLayer.GetSectionCount(); i++)
+            for ( int i = 0; roofDoubleLayer != null && i < roofDoubleLayer.GetSectionCount(); i++)
             {
                 GarmeZoSection section   = roofDoubleLayer.GetSection( i);
 
