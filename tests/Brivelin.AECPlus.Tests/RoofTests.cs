@@ -1,4 +1,5 @@
 using System;
+using System.Reflection;
 using Brivelin.AECPlus.BatiRoof;
 using Brivelin.AECPlus.Elements.Beams;
 using Brivelin.AECPlus.Elements.Roof;
@@ -9,6 +10,7 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
+using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyNcStruct.Lib3D;
 using Xunit;
@@ -129,6 +131,39 @@ namespace Brivelin.AECPlus.Tests
                     return crease;
             }
             return null;
+        }
+
+        [Fact]
+        public void ASurfaceCutAtAHeightSplitsIntoTwoPartsThatMakeItUpInPlan()
+        {
+            // a hall roof, 120 x 40: the cut's clip rectangles must reach its long eaves
+            BaseRoofShape roof = RectangleRoof(120.0, 40.0, Math.PI / 6);
+            foreach (BaseRoofSurface surface in roof.FindChildren(typeof(BaseRoofSurface), true))
+            {
+                Poly3 whole = (Poly3)surface.RoofSurface;
+                double low = 1e99, high = -1e99;
+                foreach (Vector3 v in whole.Points)
+                {
+                    low = Math.Min(low, v.z);
+                    high = Math.Max(high, v.z);
+                }
+                foreach (double share in new double[] { 0.1, 0.9 })
+                {
+                    object[] args = { low + share * (high - low), null, null };
+                    Assert.True((bool)typeof(BaseRoofSurface).GetMethod("InterVertical", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(surface, args));
+                    double below = PlanArea((Poly3ExList)args[1]), above = PlanArea((Poly3ExList)args[2]);
+                    Assert.True(below > 0 && above > 0);
+                    Assert.Equal(new Poly2(whole).Area, below + above, 6);
+                }
+            }
+        }
+
+        private static double PlanArea(Poly3ExList parts)
+        {
+            double area = 0;
+            foreach (Poly3Ex part in parts)
+                area += new Poly2(part.Contours[0]).Area;
+            return area;
         }
 
         [Fact]

@@ -438,8 +438,8 @@ V2DObjectBehaviorFlags.ObjIsCuttable | V2DObjectBehaviorFlags.ObjIsProjectable);
 				p2 = new Poly2();
 				p2.AddPoint(end);
 				p2.AddPoint(start);
-				p2.AddPoint(end - orthHeading);
 				p2.AddPoint(start - orthHeading);
+				p2.AddPoint(end - orthHeading);
 				// The start and end points are swapped and the offset reversed, so this rectangle
 				// covers the other side and the remaining part goes to innerPoly.
 				InterSurfaceVerticalPlane(innerPoly, roofSurface, surface, p2);
@@ -614,12 +614,12 @@ V2DObjectBehaviorFlags.ObjIsCuttable | V2DObjectBehaviorFlags.ObjIsProjectable);
 				{
 					Poly3Ex surfaceEx = new Poly3Ex(poly);
 					surfaceEx.Tag = roofSurface;
-					// Every merged hole is added to every merged outline, whatever its position.
+					// Each merged hole is added only to the merged outlines it lies inside.
 					if (holeList != null && holeList.Count > 0)
 					{
 						foreach (Poly3 hole in holeList)
 						{
-							surfaceEx.AddHole(hole);
+							if (IsPolygonInPoly(poly, hole)) surfaceEx.AddHole(hole);
 						}
 					}
 					polyList.Add(surfaceEx);
