@@ -288,7 +288,9 @@ namespace Brivelin.AECPlus.Elements.Roof {
 										// The tag records the index of the hole in the list, and
 										// the counter advances even for holes that yield nothing,
 										// so tags keep their list positions.
-										holePlate[0].Tag = hi;
+										if (holePlate.PointCount > 0) {
+											holePlate[0].Tag = hi;
+										}
 										if (holePlate != null) {
 											if (holePlate.PointCount > 2 && holePlate.Area > 0.0001) {
 												new_plate.AddHole(holePlate);
@@ -425,13 +427,13 @@ namespace Brivelin.AECPlus.Elements.Roof {
 					foreach (GarmeZoSurface plate in par.RoofSurface.Rungs) {
 						// Soffit plates are built only when the shape option is OnlySoffit; outer
 						// plates are always built.
-						if (par.ParentSectionElement.ParentRoofShape.ShapeProps.SurfacesOptions == eVisibleSurfaceOptions.OnlySoffit) {
+						if (((BaseRoofShape)par.FindParent(typeof(BaseRoofShape))).ShapeProps.SurfacesOptions == eVisibleSurfaceOptions.OnlySoffit) {
 							UpdateSurfacePlates(A.JL.P, liveProps, par, plate, objList);
 						}
 						UpdateSurfacePlates(A.JL.M, outProps, par, plate, objList);
 					}
 				} else {
-					if (par.ParentSectionElement.ParentRoofShape.ShapeProps.SurfacesOptions == eVisibleSurfaceOptions.OnlySoffit) {
+					if (((BaseRoofShape)par.FindParent(typeof(BaseRoofShape))).ShapeProps.SurfacesOptions == eVisibleSurfaceOptions.OnlySoffit) {
 						UpdateSurfacePlates(A.JL.P, liveProps, par, par.RoofSurface, objList);
 					}
 					UpdateSurfacePlates(A.JL.M, outProps, par, par.RoofSurface, objList);
@@ -475,9 +477,9 @@ namespace Brivelin.AECPlus.Elements.Roof {
 				if (bList == null) return;
 				BaseObjectCollList baseObjList = new BaseObjectCollList(bList);
 
-				// baseRShape stays null under a dormer, so this reading of the options throws for
-				// dormer plates and the catch logs it.
-				Poly3List poly3List = BuildSurfacePlates(type, outSurPoly2List, plate, baseRShape.ShapeProps.SurfacesOptions);
+				// The options are read from the roof shape above the surface, which is also found
+				// for dormer plates where baseRShape stays null.
+				Poly3List poly3List = BuildSurfacePlates(type, outSurPoly2List, plate, ((BaseRoofShape)par.FindParent(typeof(BaseRoofShape))).ShapeProps.SurfacesOptions);
 
 				if (poly3List != null && poly3List.Count > 0) {
 					// Existing non-manual plates are reused in order and given the new outlines;
