@@ -353,8 +353,8 @@ namespace Brivelin.AECPlus.Elements.Roof
         public override void Insert3DRep(ViewMan3D viewMan)
         {
             if (lines.Count < 1) return;
-            // The group node is built only once. While it exists, later calls add nothing, so the
-            // 3D lines stay as they were when the node was first built.
+            // The group node is built once per geometry rebuild. While it exists, later calls add
+            // nothing; ConstructSolidGeometry releases it so the next call builds it anew.
             if (visuContainer == null)
             {
                 this.visuContainer = SceneManager.CreateGroupNode();
@@ -405,6 +405,12 @@ namespace Brivelin.AECPlus.Elements.Roof
 
                 this.ClearSolidGeometry();
                 lines.Clear();
+                if (this.visuContainer != null)
+                {
+                    this.visuContainer.LockDispose = false;
+                    SceneManager.DisposeSceneNode(this.visuContainer);
+                    this.visuContainer = null;
+                }
                 BaseRoofCrease aRoofCrease = this.FindParent(typeof(BaseRoofCrease)) as BaseRoofCrease;
 
                 // The element takes the crease's global matrix. Its inverse, mtr, brings each
@@ -546,7 +552,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 }
                 else
                 {
-                    BaseRoofTileSeperate aBaseRoofTileSeperate = new BaseRoofTileSeperate(theTool.Document, surface, properties);
+                    BaseRoofTileSeperate aBaseRoofTileSeperate = new BaseRoofTileSeperate(theTool.Document, surface, properties.Clone() as RoofTileSeperateProperties);
                     aRoofCrease.AddChildElement(aBaseRoofTileSeperate, false);
                     // The matrix is set after AddChildElement, once the crease is the parent.
                     // ConstructSolidGeometry looks up that parent.
