@@ -306,6 +306,11 @@ namespace Brivelin.AECPlus.Elements.Roof
 				{
 					BaseDormerShape aDormer = CreatePreview();
 
+					if (aDormer == null)
+					{
+						return;
+					}
+
 					this.Preview3D.Scene.ClearScene();
 
 					this.Preview3D.Scene.AddObject((aDormer as BConstructionalElement).CreateVisualizationObject());
