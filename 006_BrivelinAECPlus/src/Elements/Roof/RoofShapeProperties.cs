@@ -121,6 +121,7 @@ namespace Brivelin.AECPlus.Elements.Roof
                 L.isMergeGroupElement = M.isMergeGroupElement;
                 L.isFreeTimberWork = M.isFreeTimberWork;
                 L.theDialogIsActive = M.theDialogIsActive;
+                L.ClearBuffer();
             }
         }
 
