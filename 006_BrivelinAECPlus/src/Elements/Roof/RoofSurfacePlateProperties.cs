@@ -87,7 +87,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             {
                 return;
             }
-            RoofSurfacePlateProperties aRoofDormerSurfaceProperties = (RoofSurfacePlateProperties)destination;
+            RoofSurfacePlateProperties aRoofDormerSurfaceProperties = destination as RoofSurfacePlateProperties;
             if (aRoofDormerSurfaceProperties == null)
             {
                 throw new Brivelin.PrilaZo.BaseArgumentException(Brivelin.CyCore.B.BaseErr.mismatch_TypeOfTarget, "destination");
