@@ -167,6 +167,13 @@ namespace Brivelin.AECPlus.Tests
         }
 
         [Fact]
+        public void ANormalPointingDownGivesTheAngleFrom180Degrees()
+        {
+            Assert.Equal(Math.PI * 3 / 4, GeoTools.GeoMath.GetAngleToXYPlaneFromNormalVector(new Vector3(1, 0, -1)), 9);
+            Assert.Equal(Math.PI - Math.Atan2(1, 0.2), GeoTools.GeoMath.GetAngleToXYPlaneFromNormalVector(new Vector3(1, 0, -0.2)), 9);
+        }
+
+        [Fact]
         public void ARafterOnTheEavesSectionIsFittedFromTheEavesEdgeToTheRidgeAndCutAtBothEnds()
         {
             // hipped, 45 degrees, 10 x 8: from the eave (y = 0) the ridge is 4 away in plan

@@ -186,11 +186,11 @@ namespace Brivelin.AECPlus.GeoTools
       {
         return 0.0;
       }
-      // If the normal points down, or only just up, 90° is added, so the result covers 0..180°.
-      // Example: n = (1,0,−1) gives 45° + 90° = 135°.
+      // If the normal points down, or only just up, the angle is taken from 180°, so the result covers 0..180°.
+      // Example: n = (1,0,−1) gives 180° − 45° = 135°.
       if (n.z < 1e-08)
       {
-        return Math.Atan2(lenXY, Math.Abs(n.z)) + CGPX.M90RAD;
+        return CGPX.M_PI - Math.Atan2(lenXY, Math.Abs(n.z));
       }
       return Math.Atan2(lenXY, Math.Abs(n.z));
     }
