@@ -51,8 +51,7 @@ namespace Brivelin.AECPlus.GlobalSettings
 
     /// <summary>
     /// Walks the top-level nodes and parses each element whose name matches the root text. This
-    /// method always returns false, even after parsing, so ReadXmlSettings returns false on success
-    /// as well.
+    /// method returns true after parsing and false on an error, and ReadXmlSettings passes that on.
     /// </summary>
     private bool ParseDocument(XmlDocument doc)
     {
@@ -71,7 +70,7 @@ namespace Brivelin.AECPlus.GlobalSettings
             }
           }
         }
-        return false;
+        return true;
       }
       catch (Exception ex)
       {
