@@ -49,8 +49,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LogJoinery
                 bsWood.BooleanOperation = eBooleanOperation.eDifference;
                 iT1 = pNcBase.Solids.Add(bsWood);
 
-                // Both cuts use dTopDepth as their size, so dBottDepth changes only the stored
-                // parameter and not the geometry.
+                // The top cut uses dTopDepth as its size and the bottom cut uses dBottDepth.
                 SolidBrick topSolid = new SolidBrick(pNcBase, "SolidBrick", "dTopDepth", "dWidthTopBott", "dSideWidth");
                 // iShoulder 1 and 2 swap which cut sits at LOC_X-dTopDepth and which at
                 // -dTopDepth; with any value other than 0, 1 or 2, neither cut gets a translation.
@@ -63,13 +62,13 @@ namespace Brivelin.AECPlus.NcStruct.CAM.LogJoinery
                 topSolid.BooleanOperation = eBooleanOperation.eDifference;
                 iT1 = pNcBase.Solids.Add(topSolid);
 
-                SolidBrick bottSolid = new SolidBrick(pNcBase, "SolidBrick", "dTopDepth", "dWidthTopBott", "dSideWidth");
+                SolidBrick bottSolid = new SolidBrick(pNcBase, "SolidBrick", "dBottDepth", "dWidthTopBott", "dSideWidth");
                 if (iShoulder == 0)
                     bottSolid.Movements.Add(new NcMovementTranslation("0", "LOC_Y+dWidthTopBott/2", "dHouseDepth"));
                 else if (iShoulder == 1)
-                    bottSolid.Movements.Add(new NcMovementTranslation("-dTopDepth", "LOC_Y+dWidthTopBott/2", "dHouseDepth"));
+                    bottSolid.Movements.Add(new NcMovementTranslation("-dBottDepth", "LOC_Y+dWidthTopBott/2", "dHouseDepth"));
                 else if (iShoulder == 2)
-                    bottSolid.Movements.Add(new NcMovementTranslation("LOC_X-dTopDepth", "LOC_Y+dWidthTopBott/2", "dHouseDepth"));
+                    bottSolid.Movements.Add(new NcMovementTranslation("LOC_X-dBottDepth", "LOC_Y+dWidthTopBott/2", "dHouseDepth"));
                 bottSolid.BooleanOperation = eBooleanOperation.eDifference;
                 iT1 = pNcBase.Solids.Add(bottSolid);
 
