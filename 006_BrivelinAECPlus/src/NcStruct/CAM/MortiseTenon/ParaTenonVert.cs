@@ -36,7 +36,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.MortiseTenon
 
                 string form = "0";
                 if (this.dForm == 1)
-                    form = "0";
+                    form = "1/2*dBeam";
                 // Solid dimensions are expressions over names such as LOC_X, dWidth and dBeam, so
                 // those names must exist as parameters when the node is evaluated.
                 SolidTenon sbT = new SolidTenon(pNcBase, "SolidTenon", "LOC_X-1.5", "LOC_Y+dWidth", "dBeam", form);
