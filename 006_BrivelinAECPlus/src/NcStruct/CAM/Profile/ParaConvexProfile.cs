@@ -68,6 +68,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Profile
             }
             catch (Exception e)
             {
+                Brivelin.PrilaZo.Logging.Log(this, e.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
                 return null;
             }
         }
