@@ -55,8 +55,9 @@ namespace Brivelin.AECPlus.NcStruct.CAM.ScarfJointSimpleScarf
                 int Id_solidTenon = node.Solids.Add(solidScarfJoint);
                 return node;
             }
-            catch
+            catch (System.Exception ex)
             {
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return null;
             }
         }
