@@ -56,7 +56,7 @@ namespace Brivelin.AECPlus.NcStruct.CAM.Shoulders
                 SolidShoulder solidShoulder = new SolidShoulder(nodeLocate, "AECPlus Girts Shoulder", "ParaLength", "ParaLength", "ParaHeight", "dDepth1", "dDepth2", "ParaSplinterFree", "0.0");
 
                 // Rotate the solid along the axis Z.
-                solidShoulder.Movements.Add(new NcMovementRotationGRAD("0.0", "0.0", "100.0"));
+                solidShoulder.Movements.Add(new NcMovementRotationGRAD("0.0", "0.0", "90.0"));
 
                 // Move the solid to the center.
                 int Id_solidShoulderTranslation = solidShoulder.Movements.Add(new NcMovementTranslation("-brace_heigth", "0.0", "0.0"));
