@@ -139,6 +139,9 @@ namespace Brivelin.AECPlus.NcStruct.Solids
 
 					double delta = lenY - rrr;
 
+					// Start
+					int is0 = sect.Points.Add( new Vector3( lenX, delta, -lenZ));
+
 					int ii;
 					for( ii=1; ii<segs; ii++)
 					{
