@@ -165,8 +165,14 @@ namespace Brivelin.AECPlus
 				// setting is put back.
 				bool saveShowSchematically = mRoofBuffer.RoofProps.ShowSchematically;
 				mRoofBuffer.RoofProps.ShowSchematically = true;
-				mRoofBuffer.RebuildSurfaces(false);
-				mRoofBuffer.RoofProps.ShowSchematically = saveShowSchematically;
+				try
+				{
+					mRoofBuffer.RebuildSurfaces(false);
+				}
+				finally
+				{
+					mRoofBuffer.RoofProps.ShowSchematically = saveShowSchematically;
+				}
 				mSurfaces = mRoofBuffer.Roof.GetRoofPolygons();
 
 				foreach (GarmeZo.GarmeZoSection rs in mRoofBuffer.Roof.Sections)
@@ -197,10 +203,10 @@ namespace Brivelin.AECPlus
 						Matrix34 matr = Matrix34.FromTwoPoints(new Vector3(leftEndPoint), new Vector3(rightEndPoint));
 
 						double zLevel = 100;
-						// The 0.6 threshold equals the two 0.3 insets. A shorter side gets a
+						// The 1.2 threshold equals the two 0.6 inner insets. A shorter side gets a
 						// 0.6-wide pentagon centred at dist/2 instead. For example, dist = 0.4
 						// gives x from -0.1 to 0.5.
-						if (dist >= 0.6)
+						if (dist >= 1.2)
 						{
 							int res;
 							res = sideSurface.Points.Add(matr.MultPoint(new Vector3(0.3, 0.0, zLevel)));
