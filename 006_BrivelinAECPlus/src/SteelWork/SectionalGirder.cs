@@ -977,9 +977,9 @@ namespace Brivelin.AECPlus.SteelWork
 				double[] paramList = GetMultipleDefinitionDouble(node, 'x', "xptÆæ®" );
 				double D = paramList[0]*0.001;
 				double T = paramList[1]*0.001;
-				// The inner diameter here is D - T. Example: D 0.1 and T 0.004 give an inner
-				// radius of 0.048.
-				double L = D-T;
+				// The inner diameter here is D - 2T. Example: D 0.1 and T 0.004 give an inner
+				// radius of 0.046.
+				double L = D-2.0*T;
 
 				// Four segments per quarter to match the fillet density of the other shapes, with
 				// at least 3 so rungCount 0 still makes a closed area. Example: rungCount 0 gives
