@@ -736,10 +736,11 @@ namespace Brivelin.AECPlus.Tools
                 Poly3ExList polyList = tempBox.FacesPolys();
                 Triangle3List baseCross = null;
 
-                // Without beam or beamTwoPoints, baseCross stays null, and the per-segment block
-                // (wireframe and arrow included) draws nothing.
+                // Without beam, beamTwoPoints or beamWireframe, baseCross stays null, and the
+                // per-segment block (wireframe and arrow included) draws nothing.
                 if (cursorFlags.AnyFlagsSet(CursorMulti3DFlags.beam) 
-                    || cursorFlags.AnyFlagsSet(CursorMulti3DFlags.beamTwoPoints))
+                    || cursorFlags.AnyFlagsSet(CursorMulti3DFlags.beamTwoPoints)
+                    || cursorFlags.AnyFlagsSet(CursorMulti3DFlags.beamWireframe))
                 {            
                     baseCross = new Triangle3List();
                     foreach (Poly3Ex poly in polyList)
@@ -782,6 +783,8 @@ namespace Brivelin.AECPlus.Tools
                             * Matrix34.Translation(0, -0.5 * width, -1 * height)
                             * beamVec;
 
+                        if (cursorFlags.AnyFlagsSet(CursorMulti3DFlags.beam)
+                            || cursorFlags.AnyFlagsSet(CursorMulti3DFlags.beamTwoPoints))
                         foreach (Triangle3 t3 in baseCross)
                         {
                             Triangle3 trian =
@@ -822,8 +825,9 @@ namespace Brivelin.AECPlus.Tools
                         #region arrow
                         if (cursorFlags.AnyFlagsSet(CursorMulti3DFlags.beamArrowOnEnd))
                         {
-                            // arrowLen is not reset per segment, so a shortening made here carries
-                            // over to later segments in the same list.
+                            // arrowLen is reset per segment, so a shortening made here does not
+                            // carry over to later segments in the same list.
+                            arrowLen = 0.2;
                             if (arrowLen > length + 0.1) arrowLen = 0.3 * length;
 
                             matrix = Matrix34.Scaling(arrowLen, width + dDelta, height + dDelta) 
@@ -918,8 +922,8 @@ namespace Brivelin.AECPlus.Tools
                 #region arrow
                 if (cursorFlags.AnyFlagsSet(CursorMulti3DFlags.beamArrowOnEnd))
                 {
-                    // As in the 3D path, arrowLen keeps any shortening for the segments that
-                    // follow.
+                    // As in the 3D path, arrowLen is reset for each segment.
+                    arrowLen = 0.2;
                     if (arrowLen > length + 0.1)
                         arrowLen = 0.3 * length;
 
