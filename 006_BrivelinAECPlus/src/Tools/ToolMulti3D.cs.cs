@@ -316,9 +316,9 @@ namespace Brivelin.AECPlus.Tools
 		{
 			try
 			{
-                // Element edges are rebuilt on each call, while guide rays are appended to
-                // tempGuideList.
+                // Element edges and guide rays are rebuilt on each call.
                 this.tempElementEdgeList = new List<RayXYZ>();
+                this.tempGuideList = new List<RayXYZ>();
 
 				foreach( BaseObject obj in foil.BaseObjectList)
 				{
