@@ -391,7 +391,7 @@ namespace Brivelin.AECPlus.Tools
 			matrix = Matrix4.RotationX(0f, 1f) * matrix;
 			Triangle3 value = new Triangle3(new Vector3(-2f, 0f, -0.25f), new Vector3(2f, 0f, -0.25f), new Vector3(2f, 0f, 0.25f));
 			Triangle3 value2 = new Triangle3(new Vector3(2f, 0f, 0.25f), new Vector3(-2f, 0f, 0.25f), new Vector3(-2f, 0f, -0.25f));
-			Triangle3 value3 = new Triangle3(new Vector3(-2f, 0f, -0.25f), new Vector3(2f, 0f, 0.25f), new Vector3(-2f, 0f, 0.25f));
+			Triangle3 value3 = new Triangle3(new Vector3(-2f, 0f, 0.25f), new Vector3(2f, 0f, 0.25f), new Vector3(2f, 0f, -0.25f));
 			Triangle3 value4 = new Triangle3(new Vector3(-2f, 0f, 0.25f), new Vector3(2f, 0f, -0.25f), new Vector3(-2f, 0f, -0.25f));
 			value.Transform(matrix);
 			value2.Transform(matrix);
