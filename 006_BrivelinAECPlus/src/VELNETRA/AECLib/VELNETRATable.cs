@@ -189,11 +189,22 @@ namespace VELNETRA.AECLib
         string tok = "";
         //loop for each character;
         char c;
-        // Tokens are split on space, '/' and '>' only; quotes are not treated specially, so a
-        // quoted value that contains spaces is split into several tokens.
+        bool inQuote = false;
+        // Tokens are split on space, '/' and '>' outside quotes only; the quote characters are
+        // dropped, so a quoted value that contains spaces stays in one token.
         for (n = i; n < table.Length; n++)
         {
           c = table[n];
+          if (c == '"')
+          {
+            inQuote = !inQuote;
+            continue;
+          }
+          if (inQuote)
+          {
+            tok = tok + c;
+            continue;
+          }
           switch (c)
           {
             case ' ':
@@ -214,9 +225,9 @@ namespace VELNETRA.AECLib
         //create attributes and put
         foreach (string s in sc)
         {
-          // The name/value split uses the last '=', so in a token such as a=b=c the name is "a=b"
-          // and the value is "c".
-          i = s.LastIndexOf('=');
+          // The name/value split uses the first '=', so in a token such as a=b=c the name is "a"
+          // and the value is "b=c".
+          i = s.IndexOf('=');
           // Tokens without '=', starting with '=', or ending with '=' are dropped. Only name=value
           // tokens with both sides non-empty become attributes.
           if (i >= 1)
