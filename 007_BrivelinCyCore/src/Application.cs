@@ -1673,8 +1673,8 @@ namespace Brivelin.CyCore
 						// the line width affects everything
 						if(needToEditLineWidth)
 						{
-							// A line-width change invalidates every 2D view, which also covers
-							// guide visibility, so the guide pass is skipped.
+							// A line-width change invalidates every 2D view; the guide pass
+							// still runs when guide visibility changed as well.
 							foreach(IView iView in doc.Views)
 							{
 								ViewMap2D viewMap = iView.ViewMap as ViewMap2D;
@@ -1683,7 +1683,7 @@ namespace Brivelin.CyCore
 									viewMap.UpdateView(ViewUpdateReason.InvalidateView, iView.ViewMap);
 								}
 							}
-							continue;
+							if(!needToEditGuide) continue;
 						}
 						// disable view mans and accumulate update events
 						bool viewManDisabled = doc.DisableAllViewMans(ViewManEnableToggleFlags.WaitCursor | ViewManEnableToggleFlags.AccumulateUpdates);
