@@ -42,6 +42,10 @@ namespace Brivelin.CyCore
         /// and have the combination work in both CyCAD and CADRA products. 
         /// </summary>
         internal FileChunkList objectBlackBox;
+        /// <summary>
+        /// The undo entry opened by InitializeUpdate, if any.
+        /// </summary>
+        private UndoRedoEntry updateEntryOwner;
         #endregion
 
         #region construction
@@ -576,8 +580,8 @@ namespace Brivelin.CyCore
         /// add the objects in the final part of the update.</param>
         public virtual void FinalizeInsert(BaseObjectCollList objects, Document.UndoMode undoMode, FoilUpdateResult initializeResult)
         {
-            // Unlike InitializeInsert, this does not check the undo manager; in CreateItem mode it
-            // is dereferenced on each object.
+            // In CreateItem mode objects are recorded only when the document has an undo
+            // manager.
             if ((objectDocument == null) || (objects == null))
                 return;
 
@@ -593,7 +597,7 @@ namespace Brivelin.CyCore
                 baseObject.FinalizeInsert();
 
                 // add to undo manager
-                if (undoMode == Document.UndoMode.CreateItem)
+                if (undoMode == Document.UndoMode.CreateItem && objectDocument.DocUndoManager != null)
                 {
                     // add the object to transaction
                     if (objectDocument.DocUndoManager.CurrentEntry != null)
@@ -1036,6 +1040,7 @@ namespace Brivelin.CyCore
                         bool ret = objectDocument.DocUndoManager.OpenEntry(
                                 UndoManager.UndoType.Changed,
                                 undoText, null, addUndoTypeText);
+                        updateEntryOwner = objectDocument.DocUndoManager.CurrentEntry;
                     }
 
                     foreach (BaseObject o in objects)
@@ -1080,10 +1085,12 @@ namespace Brivelin.CyCore
                 if (objectDocument.DocUndoManager != null)
                 {
                     // finalize a potential undo entry
-                    if (objectDocument.DocUndoManager.CurrentEntry != null)
+                    if (objectDocument.DocUndoManager.CurrentEntry != null
+                        && objectDocument.DocUndoManager.CurrentEntry == updateEntryOwner)
                     {
-                        // Any open entry is closed here, including one an outer caller opened.
-                        // This ends that transaction too.
+                        // Only an entry opened by this foil's InitializeUpdate is closed here,
+                        // so an outer caller's transaction stays open.
+                        updateEntryOwner = null;
                         objectDocument.DocUndoManager.CloseEntry();
                     }
 

@@ -48,6 +48,7 @@ namespace Brivelin.CyCore
         protected int versionHigh;
         protected int versionLow;
         private bool disposed;
+        private UndoRedoEntry updateEntryOwner;
 
         public Document() : this(true)
         {
@@ -3171,11 +3172,12 @@ namespace Brivelin.CyCore
             // caller must pass this same list to FinalizeUpdate.
             expandedObjects.Tag = this.DisableAllViewMans(ViewManEnableToggleFlags.AccumulateUpdates);
             // An undo entry is opened only when none is already open, so updates made inside an
-            // enclosing undo entry join it instead of starting a new one. FinalizeUpdate, however,
-            // closes whatever entry is current.
+            // enclosing undo entry join it instead of starting a new one. FinalizeUpdate closes
+            // only the entry opened here.
             if (this.docUndoManager.CurrentEntry == null)
             {
                 this.docUndoManager.OpenEntry(UndoManager.UndoType.Changed, undoText, null, addUndoTypeText);
+                this.updateEntryOwner = this.docUndoManager.CurrentEntry;
             }
             enumerator = expandedObjects.GetEnumerator();
             while (enumerator.MoveNext())
@@ -3209,8 +3211,9 @@ namespace Brivelin.CyCore
                     }
                 }
             }
-            if (this.docUndoManager.CurrentEntry != null)
+            if (this.docUndoManager.CurrentEntry != null && this.docUndoManager.CurrentEntry == this.updateEntryOwner)
             {
+                this.updateEntryOwner = null;
                 this.docUndoManager.CloseEntry();
             }
             if (initializeResult.Tag is bool)

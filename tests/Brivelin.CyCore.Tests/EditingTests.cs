@@ -3,6 +3,7 @@ using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Guides;
 using Brivelin.CyCore.Measurement;
+using Brivelin.CyCore.UndoRedo;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo3D;
@@ -88,6 +89,27 @@ namespace Brivelin.CyCore.Tests
             doc.DocUndoManager.Undo();
             line = (BaseLine)doc.FindBaseObjectByGuid(line.ObjectGuid);
             AssertPoint(2, 1, line.StartPoint);
+        }
+
+        [Fact]
+        public void UpdatesCloseOnlyTheUndoEntryTheyOpened()
+        {
+            BaseLine line = AddLine(new Vector3(0, 0, 0), new Vector3(2, 0, 0));
+            var objects = new BaseObjectCollList();
+            objects.Add(line);
+            UndoManager undo = doc.DocUndoManager;
+
+            undo.OpenEntry(UndoManager.UndoType.Changed, "outer");
+            UndoRedoEntry outer = undo.CurrentEntry;
+            foil.FinalizeUpdate(objects, foil.InitializeUpdate(objects, "inner", false));
+            Assert.Same(outer, undo.CurrentEntry);
+            doc.FinalizeUpdate(objects, doc.InitializeUpdate(objects, "inner", false));
+            Assert.Same(outer, undo.CurrentEntry);
+            undo.CloseEntry();
+
+            // an entry the update opened itself is closed by it
+            foil.FinalizeUpdate(objects, foil.InitializeUpdate(objects, "own", false));
+            Assert.Null(undo.CurrentEntry);
         }
 
         [Fact]
