@@ -73,6 +73,8 @@ namespace Brivelin.CyCore
 			// The source must already have a scene node. The copy gets its own clone of it, not a
 			// shared reference.
 			this.visualizationObject = source.visualizationObject.Clone(true,false);
+			this.fileName = source.fileName;
+			this.serializeMaterials = source.serializeMaterials;
 			if (source.visualizationMaterials != null)
 			{
 				// The copy owns its own material list, so disposing one object does not clear the
@@ -102,6 +104,10 @@ namespace Brivelin.CyCore
 				{
 					serializeMaterials = true;
 				}
+			}
+			else
+			{
+				serializeMaterials = true;
 			}
 			if (this.serializeMaterials)
 			{
@@ -294,10 +300,12 @@ namespace Brivelin.CyCore
 			// The manager's transform maps view space to world space, so its inverse projects
 			// world geometry into the 2D view.
 			Matrix4 asWorldToViewMatrix = viewMan.Transform.Inverse();
-			// visualizationObject is used as it is, not loaded. If the object was never shown in
-			// 3D, this passes null.
-			V2DMeshObject v2dObj = new V2DMeshObject(visualizationObject,
-				visualizationObject.GetWorldPosition(), asWorldToViewMatrix, LineProperties.Default, 
+			// The node is loaded if needed. If it cannot be loaded, nothing is inserted.
+			ISceneNode visu2D = GetVisualizationObject();
+			if (visu2D == null)
+				return;
+			V2DMeshObject v2dObj = new V2DMeshObject(visu2D,
+				visu2D.GetWorldPosition(), asWorldToViewMatrix, LineProperties.Default, 
 				V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable | V2DObjectBehaviorFlags.Snapable, viewMan.RepresentationFlags);
 			viewMan.InsertV2DObject(this, v2dObj);
 		}
@@ -311,6 +319,8 @@ namespace Brivelin.CyCore
 			// This call loads the node if needed and can return null if the file is missing or
 			// fails to load.
 			ISceneNode visu = GetVisualizationObject();
+			if (visu == null)
+				return;
 			// The selection and highlight state is copied onto the node on every insert, so a
 			// reused node shows the current state.
 			visu.Selected = this.objectSelected; // if set explicitly or kept alive, selection and highlighting states are maintained accross operations
