@@ -620,12 +620,11 @@ namespace Brivelin.CyCore .Collections
 			}
 			if ( _data.IsUnique )
 			{
-				// This walks the whole source array, not just the first collectionCount items.
 				// Each item is checked against the list before the copy, so duplicates inside the
 				// incoming batch itself are not caught.
-				foreach ( ViewMan item in collection )
+				for ( int i = 0; i < collectionCount; ++i )
 				{
-					EnsureUnique( item);
+					EnsureUnique( collection[i]);
 				}
 			}
 			if ( _data.Count + collectionCount > _data.Items.Length )

@@ -1103,11 +1103,10 @@ namespace Brivelin.CyGUI.Drawing
 			if (_data.IsUnique)
 			{
 				// Checks each new value only against items that are already stored. Duplicates
-				// inside toAdd itself are not found, and every element of toAdd is checked,
-				// including any slots past amount.
-				foreach (TextVariable value in toAdd)
+				// inside toAdd itself are not found.
+				for (int i = 0; i < amount; i++)
 				{
-					ThrowIfContains(value);
+					ThrowIfContains(toAdd[i]);
 				}
 			}
 

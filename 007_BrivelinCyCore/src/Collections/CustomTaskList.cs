@@ -831,8 +831,8 @@ namespace Brivelin.CyCore.Collections
 				return;
 			if (_data.IsUnique)
 			{
-				foreach (CustomTask item in items)
-					AssertUnique(item);
+				for (int i = 0; i < count; i++)
+					AssertUnique(items[i]);
 			}
 			// Growth happens at most once per range, to at least Count plus count.
 			if (_data.Count + count > _data.Items.Length)

@@ -224,8 +224,8 @@ namespace Brivelin.CyCore.Collections
 			// All items are checked before anything is copied, so a duplicate rejects the whole
 			// range and the list is left as it was.
 			if (this._data.IsUnique)
-				foreach (SectionBox item in array)
-					this.EnsureUnique( item );
+				for (int i = 0; i < count; ++i)
+					this.EnsureUnique( array[i] );
 
 			if (this._data.Count + count > this._data.Items.Length)
 				this._data.EnsureCapacity( this._data.Count + count );

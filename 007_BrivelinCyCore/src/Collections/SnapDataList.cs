@@ -767,8 +767,8 @@ namespace Brivelin.CyCore.Collections
 			// duplicate leaves the list unchanged.
 			if(this._data.IsUnique)
 			{
-				foreach(SnapData temp in array)
-					this.EnsureUnqueness(temp);
+				for(int k=0;k<count;k++)
+					this.EnsureUnqueness(array[k]);
 			}
 
 			// Growth takes the larger of double the current length and the needed size. For

@@ -1148,13 +1148,11 @@ namespace Brivelin.CyCore.Collections
             }
             if (_data.IsUnique)
             {
-                // Checks every slot of the source array, not only the first count, so with
-                // uniqueness on, a source list's spare null slots are compared against this list
-                // too. Each item is checked only against what is already stored, so duplicates
+                // Each item is checked only against what is already stored, so duplicates
                 // inside the incoming range itself are not caught here.
-                foreach (var item in items)
+                for (var i = 0; i < count; i++)
                 {
-                    CheckUnique(item);
+                    CheckUnique(items[i]);
                 }
             }
             // Grows once for the whole range rather than per element. EnsureCapacity either

@@ -994,10 +994,9 @@ namespace Brivelin.CyAEC.Collections
       if (_data.IsUnique)
       {
         // Each incoming item is checked only against items already in the list, so duplicates
-        // within the incoming range itself are not caught. The whole array is walked, not just
-        // count items.
-        foreach (IAECMaterial v in items)
-          CheckUnique(v);
+        // within the incoming range itself are not caught.
+        for (int i = 0; i < count; ++i)
+          CheckUnique(items[i]);
       }
 
       // Capacity grows before the copy, so the copy never writes past the end of the array.

@@ -1145,10 +1145,9 @@ namespace Brivelin.CyAEC.Collections
 			{
 				// Each element is checked only against what is already in this list, not against
 				// the other incoming elements, so duplicates inside the incoming array pass this
-				// check. The loop also walks the whole array, not only the first count elements;
-				// for a list source that includes unused slots past its Count.
-				foreach (Brivelin.CyAEC.Model.IAECModelNode value in array)
-					VerifyUniqueness(value);
+				// check.
+				for (int i = 0; i < count; i++)
+					VerifyUniqueness(array[i]);
 			}
 
 			// Growth happens only when the current storage is too small. EnsureCapacity doubles

@@ -1087,10 +1087,8 @@ namespace Brivelin.CyAEC.Collections
 				return;
 			if (_data.IsUnique)
 			{
-				// Walks the whole array, not only the first count elements, so when the source is
-				// another list's backing store its unused tail slots (nulls) are tested as well.
-				foreach (BaseLayer elem in array)
-					EnsureElementIsUnique(elem);
+				for (int i = 0; i < count; ++i)
+					EnsureElementIsUnique(array[i]);
 			}
 			if (_data.Count + count > _data.Items.Length)
 				_data.EnsureCapacity(_data.Count + count);

@@ -605,8 +605,8 @@ namespace Brivelin.CyAEC.Collections
                 return;
             if(_data.IsUnique)
             {
-                foreach(BaseOpeningContour value in collection)
-                    UniqueCheckImpl(value);
+                for(int i=0;i<collectionCount;i++)
+                    UniqueCheckImpl(collection[i]);
             }
             // Ensures enough room for the whole range at once, so the array grows at most once per
             // call.

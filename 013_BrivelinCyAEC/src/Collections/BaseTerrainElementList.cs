@@ -504,9 +504,9 @@ namespace Brivelin.CyAEC.Collections
             {
                 // Every check runs before anything is copied, so a rejected item leaves the list
                 // unchanged.
-                foreach (var item in source)
+                for (int i = 0; i < count; i++)
                 {
-                    CheckUnique(item);
+                    CheckUnique(source[i]);
                 }
             }
             if (_data.Count + count > _data.Items.Length)

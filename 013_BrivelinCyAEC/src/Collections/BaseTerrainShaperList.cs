@@ -416,8 +416,8 @@ namespace Brivelin.CyAEC.Collections {
 			// Every candidate is checked before any item is copied, so a rejected value leaves the
 			// list untouched.
 			if (_data.IsUnique) {
-				foreach (var item in array) {
-					SafelyCheckForInvariant(item);
+				for (var i = 0; i < count; i++) {
+					SafelyCheckForInvariant(array[i]);
 				}
 			}
 			// Grows at most once for the whole range, not once per item.

@@ -1083,8 +1083,8 @@ namespace Brivelin.CyAEC.Collections
 			}
 
 			if (_data.IsUnique) {
-				foreach (BBuilding building in items) {
-					CheckNotContained(building);
+				for (int i = 0; i < count; ++i) {
+					CheckNotContained(items[i]);
 				}
 			}
 

@@ -446,11 +446,11 @@ namespace Brivelin.CyAEC.Collections
 			if (N == 0)
 				return;
 			if (_data.IsUnique) {
-				// Checks every slot of the source array, not just the first N. It checks against
+				// Checks only the first N slots of the source array. It checks against
 				// the current contents only, so duplicates inside the source array itself are not
 				// caught.
-				foreach (BEstate value in array) {
-					EnsureUniqueness (value);
+				for (int i = 0; i < N; i++) {
+					EnsureUniqueness (array[i]);
 				}
 			}
 			// The capacity grows once for the whole batch. EnsureCapacity at least doubles, so

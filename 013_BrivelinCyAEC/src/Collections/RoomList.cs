@@ -643,7 +643,7 @@ namespace Brivelin.CyAEC.Collections {
          // Each room of the incoming array is checked against the current list only. Rooms that
          // repeat inside the incoming array itself are not compared to each other here.
          if(this._data.IsUnique)
-            foreach(BRoom room in array) RaiseDuplicateIfRoomExists(room);
+            for(int i=0;i<arrayCount;++i) RaiseDuplicateIfRoomExists(array[i]);
          // Capacity grows once for the whole batch instead of once per element.
          if(this._data.Count+arrayCount>this._data.Items.Length) this._data.EnsureCapacity(this._data.Count+arrayCount);
          // Elements are appended after Count, so "insert" here always means adding at the end.

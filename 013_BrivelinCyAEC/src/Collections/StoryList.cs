@@ -901,12 +901,12 @@ namespace Brivelin.CyAEC.Collections
 			//
 			if (_data.IsUnique)
 			{
-				// Every element of the passed array is checked, not only the first count. Checks
+				// Only the first count elements of the passed array are checked. Checks
 				// run before any copy, so a duplicate throws with the list unchanged. Items in the
 				// incoming array are compared only against the list, not against each other.
-				foreach (BStory  item in value)
+				for (int i = 0; i < count; i++)
 				{
-					ValidateUnique(item);
+					ValidateUnique(value[i]);
 				}
 			}
 

@@ -218,8 +218,8 @@ namespace Brivelin.CyAEC.Collections {
 			if (count == 0)
 				return;
 			if (_data.IsUnique)
-				foreach (Brivelin.CyAEC.Elements.Wall.WallFacePoly value in array)
-					Debug_VerifyUnique(value);
+				for (int i = 0; i < count; ++i)
+					Debug_VerifyUnique(array[i]);
 			// Grows only when needed, so appending within the spare capacity never reallocates.
 			if (_data.Count + count > _data.Items.Length)
 				_data.EnsureCapacity(_data.Count + count);

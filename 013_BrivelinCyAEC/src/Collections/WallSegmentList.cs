@@ -436,8 +436,8 @@ namespace Brivelin.CyAEC.Collections
       {
         // Each incoming item is checked only against items already stored, not against the others
         // in the same batch, so a batch can still add duplicates of itself.
-        foreach (var L in array)
-          Check(L);
+        for (var i = 0; i < n; ++i)
+          Check(array[i]);
       }
 
       // Grows once to fit the whole batch instead of once per item.

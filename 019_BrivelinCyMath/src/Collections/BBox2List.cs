@@ -1016,8 +1016,8 @@ namespace Brivelin.CyMath.Collections {
 			// Checks each incoming item against the current list only, one at a time, before any
 			// are added.
 			if (this._data.IsUnique)
-				foreach (Brivelin.CyMath.Geo2D.BBox2 item in array)
-					this.CheckValueUnique(item);
+				for (int i = 0; i < count; ++i)
+					this.CheckValueUnique(array[i]);
 			if (this._data.Count + count > this._data.Items.Length)
 				this._data.EnsureCapacity(this._data.Count + count);
 			// Copies the first count elements of the source array and ignores any others.

@@ -659,7 +659,7 @@ public class Line2List : ILine2List, ICloneable
 ///<summary>Assumes capacity has been established.</summary>
 	private void InternalAddRange(Line2[] array, int cnt)
 	{
-		// The array overload passes array.Length, so with IsUnique set the foreach below checks
+		// The array overload passes array.Length, so with IsUnique set the loop below checks
 		// every element of the source array.
 		if (cnt == 0)
 			return;
@@ -668,9 +668,9 @@ public class Line2List : ILine2List, ICloneable
 		{
 			// Each value is checked only against items already in this list, not against the
 			// others in the incoming array, so duplicates within the array itself pass.
-			foreach (Line2 L in array)
+			for (int i=0; i < cnt; i++)
 			{
-				InternalValidate(L);
+				InternalValidate(array[i]);
 			}
 		}
     // Growth happens once for the whole range, so at most one reallocation per call.

@@ -474,8 +474,8 @@ namespace Brivelin.CyMath.Collections
    if (count == 0)
     return;
    if (this._data.IsUnique)
-    foreach (PathElement item in items)
-     this.ThrowIfNotUnique(item);
+    for (int i = 0; i < count; ++i)
+     this.ThrowIfNotUnique(items[i]);
    if (this._data.Count + count > this._data.Items.Length)
     this._data.EnsureCapacity(this._data.Count + count);
    Array.Copy(items, 0, this._data.Items, this._data.Count, count);

@@ -1048,12 +1048,12 @@ namespace Brivelin.CyMath.Collections
 			if( count == 0 )
 				return;
 
-			// With IsUnique set, every entry of the whole array is checked against the current
-			// contents, not just the first count entries. Duplicates within the array itself are
+			// With IsUnique set, the first count entries are checked against the current
+			// contents. Duplicates within the array itself are
 			// not detected, because IndexOf only searches the existing items.
 			if( this._data.IsUnique )
-				foreach( Poly2 L in array )
-					this.CheckUnique( L );
+				for( int i = 0; i < count; i++ )
+					this.CheckUnique( array[i] );
 
 			if( this._data.Count + count > this._data.Items.Length )
 				this._data.EnsureCapacity( this._data.Count + count );

@@ -646,8 +646,8 @@ namespace Brivelin.CyMath.Collections
          if (arrayCount == 0) return;
 
          if (_data.IsUnique) {
-            foreach (Brivelin.CyMath.Geo3D.Poly3Ex value in array) {
-               VerifyUnique(value);
+            for (Int32 i = 0; i < arrayCount; i++) {
+               VerifyUnique(array[i]);
             }
          }
 

@@ -640,9 +640,9 @@ namespace Brivelin.CyMath.Collections
 				// Should be thread safe, because 1) items[i] is always unique in loop, and 2) individual
 				// calls to IndexOf() are expected to be thread safe but they are not affected by general
 				// items collection thread safety.
-				foreach (Poly3 item in items)
+				for (int i = 0; i < itemsCount; ++i)
 				{
-					CheckUniqueness(item);
+					CheckUniqueness(items[i]);
 				}
 			}
 

@@ -543,8 +543,8 @@ if ( count == 0 )
 // within the incoming array are not compared with each other.
 if ( _data.IsUnique )
 	{
-	foreach ( Transform3D item in array )
-		_ValidateIsUnique( item ) ;
+	for ( int i = 0 ; i < count ; i++ )
+		_ValidateIsUnique( array [ i ] ) ;
 	}
 
 if ( _data.Count + count > _data.Items.Length )

@@ -904,12 +904,12 @@ namespace Brivelin.CyMath.Collections {
                 return;
             }
             if (_data.IsUnique) {
-                // With IsUnique on, every element of array is checked, including any past range.
+                // With IsUnique on, the first range elements of array are checked.
                 // Items in the incoming batch are checked only against the existing list, never
                 // against each other, so a batch that holds the same reference twice is added as
                 // is. Any element already present makes the call fail before anything is copied.
-                foreach (var item in array) {
-                    AssertNotContains(item);
+                for (var i = 0; i < range; i++) {
+                    AssertNotContains(array[i]);
                 }
             }
             if (_data.Count + range > _data.Items.Length) {

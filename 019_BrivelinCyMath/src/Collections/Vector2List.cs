@@ -1193,14 +1193,12 @@ namespace Brivelin.CyMath.Collections
     /// <param name="count">the number of elements from array to be added</param>
     private void AddRange( Vector2[] array, int count  )
     {
-      // When unique mode is on, every element of the whole array is checked, not only the first
-      // count elements.
       if (count == 0)
         return;
       if (this._data.IsUnique)
       {
-        foreach (Vector2 vValue in array)
-          CheckValue(vValue);
+        for (int i = 0; i < count; i++)
+          CheckValue(array[i]);
       }
       // Grows at most once for the whole range, so a large AddRange does not reallocate
       // repeatedly.

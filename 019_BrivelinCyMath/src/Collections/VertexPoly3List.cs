@@ -625,11 +625,11 @@ namespace Brivelin.CyMath.Collections
             }
             if( _data.IsUnique )
             {
-                // This scans the whole array, including slots beyond colSize, and it does not
+                // This scans the first colSize slots of the array, and it does not
                 // compare values within the batch to each other.
-                foreach( VertexPoly3 value in values )
+                for( Int32 i = 0; i < colSize; i++ )
                 {
-                    VerifyValueDoesNotAlreadyExists( value );
+                    VerifyValueDoesNotAlreadyExists( values[i] );
                 }
             }
             if( ( _data.Count + colSize ) > _data.Items.Length )

@@ -591,11 +591,11 @@ namespace Brivelin.CyCore.Tools.MultiSelection
 			if (count == 0)
 			return;
 			
-			// Checks the whole source array against current contents only; duplicates inside the
-			// source itself are not rejected, and items beyond count are checked too.
+			// Checks the first count items against current contents only; duplicates inside the
+			// source itself are not rejected.
 			if (_data.IsUnique)
-			foreach (MultiSelectionModification item in items)
-			CheckNotContained(item);
+			for (int i = 0; i < count; ++i)
+			CheckNotContained(items[i]);
 			if (_data.Count + count > _data.Items.Length)
 			_data.EnsureCapacity(_data.Count + count);
 			

@@ -514,7 +514,7 @@ namespace Brivelin.CyCore.Collections
 		{
 			if (count == 0) return;
 			if (_data.IsUnique)
-				foreach (var item in items) EnsureUnique(item);
+				for (Int32 i = 0; i < count; ++i) EnsureUnique(items[i]);
 			if (_data.Count + count > _data.Items.Length)
 				_data.Grow(_data.Count + count);
 			Array.Copy(items,

@@ -619,8 +619,8 @@ namespace Brivelin.CyCore.Collections
 			// Each value is checked only against items already in the list, not against the other
 			// values being added, so duplicates within the same array are not caught.
 			if(_data.IsUnique)
-				foreach(Type value in array)
-					_CheckUniqe(value);
+				for(Int32 i = 0; i < len; ++i)
+					_CheckUniqe(array[i]);
 
 			// Growth to at least Count + len, or to double the capacity if that is larger.
 			if(_data.Count + len > _data.Items.Length)

@@ -1103,8 +1103,8 @@ namespace Brivelin.CyAEC.Collections
 			if (count == 0)
 				return; // collection is empty
 			if (_data.IsUnique)
-                foreach (IAECElement value in items)
-					Check(value);
+                for (int i = 0; i < count; i++)
+					Check(items[i]);
             // The list grows at most once for the whole range.
             if (_data.Count + count > _data.Items.Length)
                 _data.EnsureCapacity(_data.Count + count);

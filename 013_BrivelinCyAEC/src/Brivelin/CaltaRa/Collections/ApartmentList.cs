@@ -776,8 +776,8 @@ namespace Brivelin.CyAEC.Collections {
 			// Items are checked only against what is already in the list, before any of them are
 			// copied. A rejected range therefore adds nothing.
 			if (_data.IsUnique) { // checking if add
-				foreach (Model.BApartment val in array) {
-					CheckUnique(val);
+				for (int i = 0; i < count; ++i) {
+					CheckUnique(array[i]);
 				}
 			}
 			// Capacity is ensured once for the whole range rather than once per item.

@@ -609,8 +609,8 @@ namespace Brivelin.CyAEC.Collections
         return;
       
       if (_data.IsUnique) {
-        foreach (BaseOpening value in items)
-          Check(value);
+        for (int index=0 ; index < count ; index++)
+          Check(items[index]);
       }
       
       // Grows the array once for the whole batch rather than once per item.

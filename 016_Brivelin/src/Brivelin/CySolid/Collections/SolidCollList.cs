@@ -367,9 +367,9 @@ namespace Brivelin.CySolid.Collections
 			// duplicate leaves the list unchanged.
 			if (_data.IsUnique)
 			{
-				foreach (var sp in array)
+				for (int i = 0; i < count; ++i)
 				{
-					CheckUnique(sp);
+					CheckUnique(array[i]);
 				}
 			}
 			// Grows once for the whole batch instead of once per item.

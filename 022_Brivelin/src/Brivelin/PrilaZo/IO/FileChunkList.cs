@@ -844,9 +844,9 @@ namespace Brivelin.PrilaZo.IO
 				if (_data.IsUnique)
 				{
 					FileChunk[] array2 = array;
-					foreach (FileChunk value in array2)
+					for (int i = 0; i < count; i++)
 					{
-						ValidateValueUnique(value);
+						ValidateValueUnique(array2[i]);
 					}
 				}
 				if (_data.Count + count > _data.Items.Length)

@@ -651,8 +651,8 @@ namespace Brivelin.PrilaZo.IO
             {
                 // Each new item is checked against the current contents only, not against the
                 // other items in the same batch.
-                foreach (IFileTypeDescription item in items)
-			        _Validate (item);
+                for (int i = 0; i < count; i++)
+			        _Validate (items[i]);
             }
 
 			// For example, with Count 10, 16 slots and 30 items added, the double would be 32, but

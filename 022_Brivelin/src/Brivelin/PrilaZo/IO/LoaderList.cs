@@ -923,8 +923,8 @@ namespace Brivelin.PrilaZo.IO
                 return;
             // validate all items first
             if (_data.IsUnique)
-                foreach (ILoader value in array)
-                    EnsureUnique(value);
+                for (Int32 index = 0; index < arrayCount; index++)
+                    EnsureUnique(array[index]);
             // Growth happens at most once, to at least Count + arrayCount slots.
             if ((_data.Count + arrayCount) > _data.Items.Length)
                 _data.ValidateCapacity(_data.Count + arrayCount);

@@ -755,16 +755,15 @@ namespace Brivelin.PrilaZo.IO
 
 		private void AddRange(PathListItem[] range, int count)
 		{
-			// Only the first count items of range are copied, but in unique mode every element of
-			// range is checked.
+			// Only the first count items of range are checked and copied.
 			if(count == 0) return;
 			if(_data.IsUnique)
 			{
-				foreach(PathListItem item in range)
+				for(int i = 0; i < count; i++)
 				{
 					// This only checks against items already in the list, not for duplicates
 					// within range itself.
-					IsValueUnique(item);
+					IsValueUnique(range[i]);
 				}
 			}
 			// Grows once to hold the whole range instead of once per item.

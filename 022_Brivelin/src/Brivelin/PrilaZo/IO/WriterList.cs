@@ -1111,9 +1111,9 @@ namespace Brivelin.PrilaZo.IO
             // copied, so a duplicate aborts the whole range with the list unchanged.
             if(_data.IsUnique)
             {
-                foreach(IWriter writer in array)
+                for(int i = 0; i < count; i++)
                 {
-                    CheckUnique(writer);
+                    CheckUnique(array[i]);
                 }
             }
             var size = _data.Count;

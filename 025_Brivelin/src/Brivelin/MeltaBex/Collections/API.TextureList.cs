@@ -733,9 +733,9 @@ namespace Brivelin.MeltaBex.Collections
 
 			if (_data.IsUnique)
 			{
-				foreach (ITexture value in array)
+				for (int i=0; i<count; i++)
 				{
-					CheckUnique(value);
+					CheckUnique(array[i]);
 				} // foreach value
 			} // if
 

@@ -790,9 +790,9 @@ namespace Brivelin.MeltaBex.Collections
       {
         // In unique mode every incoming item is checked before anything is copied, so a rejected
         // item leaves the list unchanged.
-        foreach (IDisplayList i in array)
+        for (Int32 i = 0; i < count; i++)
         {
-          Validate (i);
+          Validate (array[i]);
         }
       }
       // Growth happens at most once per range because EnsureCapacity accepts the full target size.

@@ -768,8 +768,8 @@ namespace Brivelin.MeltaBex.Collections
 			// Every element is checked against the current contents before anything is copied, so
 			// a duplicate leaves the list unchanged.
 			if (_data.IsUnique)
-				foreach(IMaterialFactory item in collection )
-					EnsureUnique(item);
+				for (int i=0;i<n;i++)
+					EnsureUnique(collection[i]);
 			// Grows at most once for the whole range instead of once per element.
 			if (_data.Count + n > _data.Items.Length)
 				_data.EnsureCapacity(_data.Count + n);

@@ -327,7 +327,7 @@ namespace Brivelin.MeltaBex.Collections {
 			if (count == 0) return;
 			// Duplicates are checked against the current contents before anything is copied, so a
 			// rejected range leaves the list unchanged.
-			if (_data.IsUnique) foreach (IRendererFactory rfactory in items) CheckNotContained(rfactory);
+			if (_data.IsUnique) for (int i = 0; i < count; i++) CheckNotContained(items[i]);
 			// Grows once for the whole batch instead of once per item.
 			if (_data.Count + count > _data.Items.Length) _data.EnsureCapacity(_data.Count + count);
 			System.Array.Copy(items, 0, _data.Items, _data.Count, count);

@@ -462,7 +462,7 @@ namespace Brivelin.MeltaBex.Collections
     {
       if(nitems == 0) return;
       if(_data.IsUnique)
-        foreach(IRenderer o in array) StrictCheckConformity(o);
+        for(int index = 0; index < nitems; ++index) StrictCheckConformity(array[index]);
       if(_data.Count + nitems > _data.Items.Length)
         _data.EnsureCapacity(_data.Count + nitems);
       Array.Copy(array, 0, _data.Items, _data.Count, nitems);

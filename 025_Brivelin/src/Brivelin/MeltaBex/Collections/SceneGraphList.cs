@@ -462,8 +462,8 @@ namespace Brivelin.MeltaBex.Collections {
             if (_data.IsUnique) {
                 // Each incoming item is checked against the current entries only, so duplicates
                 // within the incoming array itself pass.
-                foreach (var item in array) {
-                    ValidateAbsence(item);
+                for (int index = 0; index < count; index++) {
+                    ValidateAbsence(array[index]);
                 }
             }
 

@@ -792,14 +792,14 @@ namespace Brivelin.MeltaBex.Collections
 				return;
 			}
 
-			// The loop walks the whole array, not just the first num entries, and compares each
+			// The loop walks the first num entries of the array and compares each
 			// value only against items already stored. A throw here happens before any copy, so
 			// the list is left unchanged.
 			if ( _data.IsUnique )
 			{
-				foreach ( ISceneNodeFactory v in array )
+				for ( int i = 0; i < num; i++ )
 				{
-					CheckUnique( v );
+					CheckUnique( array[i] );
 				}
 			}
 			// Capacity is grown once for the whole range instead of once per element.

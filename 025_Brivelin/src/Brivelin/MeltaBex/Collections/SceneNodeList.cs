@@ -1349,10 +1349,8 @@ namespace Brivelin.MeltaBex.Collections
 
             if (_data.IsUnique)
                 {
-                // This walks the entire source array, not only the first count items. For a
-                // SceneNodeList source, that includes the null slots beyond its Count.
-                foreach (ISceneNode value in array)
-                    Validate(value);
+                for (int index = 0; index < count; index++)
+                    Validate(array[index]);
                 }
 
             // Grows only when the combined count exceeds the current length. Data.Reserve takes

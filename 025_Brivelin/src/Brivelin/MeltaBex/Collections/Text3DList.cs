@@ -1112,11 +1112,11 @@ namespace Brivelin.MeltaBex.Collections
 			}
 			if( _data.IsUnique ) 
 			{
-        // Checks the whole source array, not just its first count items, and only against elements
+        // Checks the first count items of the source array, only against elements
         // already stored; duplicates inside the source itself are not caught.
-        foreach( Text3D value in array)
+        for( int idx = 0; idx < count; idx++ )
         {
-          CheckForUniqueness(value);
+          CheckForUniqueness(array[idx]);
         }
 			}
 			

@@ -484,10 +484,10 @@ namespace Brivelin.MeltaBex.Collections {
 		    }
 		
 			if (this._data.IsUnique) {
-				// The whole array is checked, including slots past count, and only against items
+				// The first count items are checked, only against items
 				// already in the list, so duplicates inside the array itself are not detected.
-				foreach (ITextureFactory obj in array) {
-					this.VerifyUnique(obj);
+				for (Int32 i = 0; i < count; ++i) {
+					this.VerifyUnique(array[i]);
 				}
 			}
 
