@@ -409,8 +409,8 @@ namespace Brivelin.CyCore.Collections
 			// against the other incoming items, and the whole range is checked before anything is
 			// added.
 			if (_data.IsUnique)
-				foreach (IViewMap C in L)
-					CheckUnique(C);
+				for (int i = 0; i < M; i++)
+					CheckUnique(L[i]);
 
 			if (_data.Count + M > _data.Items.Length)
 				_data.IncDim(_data.Count + M);
