@@ -113,6 +113,18 @@ namespace Brivelin.CyCore.Tests
         }
 
         [Fact]
+        public void RemoveByTypeRemovesEveryOccurrence()
+        {
+            BaseLine line = AddLine(new Vector3(0, 0, 0), new Vector3(2, 0, 0));
+            var objects = new BaseObjectCollList();
+            objects.Add(line);
+            objects.Add(foil);
+            objects.Add(line);
+            objects.RemoveByType(typeof(BaseLine), false);
+            Assert.Single(objects);
+        }
+
+        [Fact]
         public void GuideAndMeasureBetweenTwoPointsGiveTheDistance()
         {
             Vector3 p1 = new Vector3(1, 1, 0), p2 = new Vector3(4, 5, 0);

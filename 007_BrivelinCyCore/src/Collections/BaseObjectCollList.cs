@@ -1576,8 +1576,8 @@ namespace Brivelin.CyCore.Collections
             for( var i=0; i<_data.Count; i++ )
             {
                 var IBo_to_be_deleted_found = false;
-                // An object that appears several times is collected only once. This check uses
-                // reference equality, not Equals.
+                // An object already collected is added again for each further occurrence, so every
+                // occurrence is removed. This check uses reference equality, not Equals.
                 foreach( var IBo_to_be_deleted in blToBeDeleted )
                 {
                     if( IBo_to_be_deleted == this[i] )
@@ -1588,7 +1588,10 @@ namespace Brivelin.CyCore.Collections
                 }
 
                 if( IBo_to_be_deleted_found )
+                {
+                    blToBeDeleted.Add( this[i] );
                     continue;
+                }
 
                 var IBo = this[i];
                 if( IBo != null )
