@@ -891,6 +891,8 @@ namespace Brivelin.CyCore.Collections
 			
 			public int IndexOf(BaseObject key)
 			{
+				if (key == null)
+					return -1;
 				int num = this._data.IndexOfKey(key);
 				if (num < 0)
 					return -1;
