@@ -91,8 +91,8 @@ namespace Brivelin.CyCore.Collections
         /// <returns></returns>
         public bool Equals(BaseObjectISceneNodePair pair)
         {
-            // Keys are compared with BaseObject.Equals, and values are compared null-safely.
-            if (!this.Key.Equals(pair.Key))
+            // Keys are compared null-safely with BaseObject.Equals, and values are compared null-safely.
+            if (this.Key == null ? pair.Key != null : !this.Key.Equals(pair.Key))
                 return false;
 
             if (this.Value == null)
