@@ -56,9 +56,8 @@ namespace Brivelin.CyCore.Collections
 		
 		public bool Equals(BaseObjectV2DObjectListPair pair)
 		{
-			// Throws NullReferenceException on a default-constructed pair, because Key is null
-			// there.
-			if (!(this.Key.Equals(pair.Key)))
+			// A default-constructed pair has a null key, which only matches another null key.
+			if (!(object.Equals(this.Key, pair.Key)))
 				return false;
 			if (this.Value == null)
 				return pair.Value == null;
