@@ -664,7 +664,7 @@ namespace Brivelin.CyCore.Collections {
             // Every element is checked against the items already present before anything is
             // copied, so a rejected range leaves the list unchanged. Duplicates inside the
             // incoming array itself are not compared with each other.
-            if(_data.IsUnique) {foreach(Brivelin.CyCore.Measurement.BMeasureLine obj in array) EnsureUnique(obj); }
+            if(_data.IsUnique) {for(int i = 0; i < count; i++) EnsureUnique(array[i]); }
             // Capacity grows only when the combined count exceeds it. EnsureCapacity's doubling
             // still applies: 10 items in 16 slots plus 10 more gives 32.
             if (this._data.Count + count > this._data.Items.Length)
