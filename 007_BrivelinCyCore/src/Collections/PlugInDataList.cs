@@ -829,8 +829,8 @@ namespace Brivelin.CyCore.Collections
 				return;
 
 			if ( _data.IsUnique )
-				foreach ( PlugInData item in array )	
-					this.EnsureUnique( item );
+				for ( int i = 0; i < arrayCount; i++ )
+					this.EnsureUnique( array[ i ] );
 
 			// A single growth step covers the whole batch, taking the doubled size or the exact
 			// total, whichever is larger.
