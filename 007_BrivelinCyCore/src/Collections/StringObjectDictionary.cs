@@ -10,6 +10,7 @@ namespace Brivelin.CyCore.Collections
 
 		#region IT
 
+		[Serializable]
 		[NotObfuscate]
 		sealed private class IT
 		{
@@ -2042,7 +2043,7 @@ namespace Brivelin.CyCore.Collections
 
 			for (int i = 0; i < index; i ++)
 			{
-				if (currentkeys[i].Equals(entry.Key))
+				if (string.Equals(currentkeys[i], entry.Key))
 				{
 					if (currentvalues[i] == null)
 					{
