@@ -646,8 +646,8 @@ namespace Brivelin.CyCore.Collections
 			if ( _data.IsUnique ){
 				// Only items that are already in the list are checked; duplicates within the added
 				// batch are not detected.
-				foreach ( ToolsData value in items )
-					VerifyNew( value );
+				for ( int i = 0; i < count; i++ )
+					VerifyNew( items[i] );
 			}
 
 			// ensure capacity
