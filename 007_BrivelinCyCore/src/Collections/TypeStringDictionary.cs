@@ -1466,6 +1466,7 @@ namespace Brivelin.CyCore.Collections {
         /// <summary>
         /// Data holder class
         /// </summary>
+        [Serializable()]
         private sealed class FT {
             /// <summary>
             /// Used both for the first allocation and whenever the arrays are empty or shrunk to
