@@ -948,8 +948,8 @@ namespace Brivelin.CyCore.Collections
 			// copied, so a rejected range leaves the list unchanged.
 			if (_data.IsUnique)
 			{
-				foreach(V2DObjectList item in array)
-					CheckUniqueness(item);
+				for (int i = 0; i < count; i++)
+					CheckUniqueness(array[i]);
 			}
 
 			// Growth goes straight to the required size when doubling would not be enough.
