@@ -472,6 +472,7 @@ namespace Brivelin.CyCore.Cursors
         if (visuObject != null && visuObject != value)
         {
           // Dispose current object.
+          visuObject.LockDispose = false;
           SceneManager.DisposeSceneNode(visuObject);
         }
         this.visuObject = value;
@@ -992,6 +993,11 @@ namespace Brivelin.CyCore.Cursors
       private const int TA_RIGHT = 2;
 
       /// <summary>
+      /// Raster operation: inverse of the XOR of pen and screen colour.
+      /// </summary>
+      private const int R2_NOTXORPEN = 10;
+
+      /// <summary>
       /// The graphics object the device context was acquired from.
       /// </summary>
       private Graphics graphics;
@@ -1198,6 +1204,9 @@ namespace Brivelin.CyCore.Cursors
 
         // get dc
         hDC = graphics.GetHdc();
+
+        // XOR-style drawing, so drawing the same lines twice restores the screen.
+        SetROP2(hDC, R2_NOTXORPEN);
 
         if (prevClipRegion != IntPtr.Zero)
         {
