@@ -186,7 +186,7 @@ namespace Brivelin.CyGUI.Drawing
 						// GDI+ scales dash entries by pen width, so a run of 3 draws 0.75 units at
 						// width 0.25.
 						penLine.DashPattern = template;
-						if (lineStyle.LinePen != null && lineStyle.LinePen != penLine)
+						if (lineStyle.LinePen != null)
 						{
 							lineStyle.LinePen.Dispose();
 						}
