@@ -153,7 +153,7 @@ namespace Brivelin.CyCore.Cursors
 						Vector3 vector9 = point.Transformed(matrix4_0);
 						double radiusX2 = Util.Abs(vector9.x - vector8.x);
 						double radiusY2 = Util.Abs(vector9.y - vector8.y);
-						Poly3 poly7 = new Ellipse3(tool.Points[0], radiusX2, radiusY2, matrix4_0.ZAxis).Discretize();
+						Poly3 poly7 = new Ellipse3(tool.Points[0].MidPoint(point), radiusX2, radiusY2, matrix4_0.ZAxis).Discretize();
 						Lines3DAddPoly(poly7);
 						base.Draw(graphics, viewMap, Vector3.zeroVector);
 					}
