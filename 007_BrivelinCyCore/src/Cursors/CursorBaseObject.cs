@@ -182,6 +182,10 @@ namespace Brivelin.CyCore.Cursors
 				{
 					this.visuObject = groupNode;
 				}
+				else
+				{
+					SceneManager.DisposeSceneNode(groupNode);
+				}
 			}
 			if (this.visuObject != null)
 			{
