@@ -65,8 +65,8 @@ namespace Brivelin.CyCore.Cursors
 							break;
 						case ToolCircle.CircleType.TwoPointsRectangle:
 							center = circleTool.Points[0].MidPoint(point);
-							Vector2 p = new Vector2(circleTool.Points[0]);
-							Vector2 p0 = new Vector2(point);
+							Vector2 p = map.WorldCtoViewManC(circleTool.Points[0]);
+							Vector2 p0 = map.WorldCtoViewManC(point);
 							// The radius is the smaller half side of the box spanned by the two
 							// points, so the circle fits inside it: a box of 6 by 4 gives r = 2.
 							double r1 = Util.Abs(p0.y - p.y) / 2.0;
