@@ -66,6 +66,8 @@ namespace Brivelin.CyCore
 
          updatingDialogData = true;
          UpdateDialogDataResult result;
+         try
+         {
 
          // False loads the data into the controls; true writes the control contents back into the
          // data.
@@ -87,9 +89,12 @@ namespace Brivelin.CyCore
             result                = UpdateDialogDataResult.DataValidated;
          }
 
-         // The flag is only cleared on a normal return. An exception above leaves it set, and
-         // every later call then reports Busy.
-         updatingDialogData = false;
+         }
+         finally
+         {
+            // The flag is cleared on every exit, including when an exception is thrown above.
+            updatingDialogData = false;
+         }
          return result;
       }
 
