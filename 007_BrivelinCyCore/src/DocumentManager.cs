@@ -442,8 +442,8 @@ public class DocumentManager : IDocumentManager {
 
 		// check, if it is a relative path
 		string path;
-		// Relative names are resolved against the default paths for this file type; the original
-		// fileName, not the resolved path, is passed to the loader.
+		// Relative names are resolved against the default paths for this file type; the resolved
+		// path is passed to the loader.
 		if (PathListItem.IsRelativePath (fileName))
 			path = IOManager.IORegistry[CyFileType.Document].DefaultPaths.GetAbsolutePath (fileName);
 		else
@@ -464,7 +464,7 @@ public class DocumentManager : IDocumentManager {
 			if (cyloader != null) {
 
 				if (cyloader.SupportedFileTypes.IncludesExtension (ext)) {
-					OpenDocument (fileName, cyloader);
+					OpenDocument (path, cyloader);
 					return;
 				}
 			}
@@ -1363,7 +1363,7 @@ public class DocumentManager : IDocumentManager {
 			FireDocumentWritten (de);
 		}
 
-		return success;
+		return success || !result;
 	}
 
 	//===================================
