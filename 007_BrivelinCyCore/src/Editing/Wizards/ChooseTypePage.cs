@@ -140,13 +140,13 @@ namespace Brivelin.CyCore.Editing.Wizards
             // 
             resources.ApplyResources(this._btnSelAll, "_btnSelAll");
             this._btnSelAll.Name = "_btnSelAll";
-            this._btnSelAll.Click += new System.EventHandler(this.OnInvertAllClicked);
+            this._btnSelAll.Click += new System.EventHandler(this.OnSelectAllTypeClicked);
             // 
             // _btnSelInvert
             // 
             resources.ApplyResources(this._btnSelInvert, "_btnSelInvert");
             this._btnSelInvert.Name = "_btnSelInvert";
-            this._btnSelInvert.Click += new System.EventHandler(this.OnSelectAllTypeClicked);
+            this._btnSelInvert.Click += new System.EventHandler(this.OnInvertAllClicked);
             // 
             // _categoriesTree
             // 
