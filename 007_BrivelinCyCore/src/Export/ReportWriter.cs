@@ -162,6 +162,10 @@ namespace Brivelin.CyCore.Export
 					DialogResult eResult = MessageBox.Show(ex.Message);
 					return ExportError.AppError;
 				}
+				finally
+				{
+					proc.Dispose();
+				}
 			}
 			return ExportError.None;
 		}
@@ -169,6 +173,8 @@ namespace Brivelin.CyCore.Export
 		private ExportError InitializeList()
 		{
 			// Initialize List and Label				
+			if (list != null)
+				list.Dispose();
 			list = new ListLabel();
 			
 			// Set to current culture 
@@ -234,9 +240,10 @@ namespace Brivelin.CyCore.Export
 			}
 			catch (Exception ex)
 			{
-				// Only a user abort is reported. Every other designer error still returns None.
+				// A user abort is reported as UserAborted; every other designer error as PrintErrorUnKnown.
 				if (ex.GetType() == typeof(LL_User_Aborted_Exception))
 					return ExportError.UserAborted;
+				return ExportError.PrintErrorUnKnown;
 			}				
 			return ExportError.None;
 		}
