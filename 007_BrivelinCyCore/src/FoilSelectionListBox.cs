@@ -32,9 +32,10 @@ namespace Brivelin.CyCore
 			}
 			set
 			{
-				// A null value clears the items but keeps the previous selection object.
+				// A null value clears the items and the selection object.
 				if (value == null)
 				{
+					this.foilSelection = null;
 					this.Items.Clear();
 					return;
 				}
@@ -106,7 +107,7 @@ namespace Brivelin.CyCore
 			{
 				Brivelin.CyCore.BFoil foil = this.foilSelection.GetFoil(i);
 				// Null layers are skipped. Item indices then no longer match selection indices,
-				// which ApplyItemCheck relies on.
+				// so ApplyItemCheck maps them back.
 				if (foil != null)
 				{
 					int num = this.Items.Add(foil.NameExtended, this.foilSelection.IsSelected(i));
@@ -116,9 +117,22 @@ namespace Brivelin.CyCore
 
 		private void ApplyItemCheck(System.Windows.Forms.ItemCheckEventArgs e)
 		{
-			// The item index is used directly as the selection index.
-			this.foilSelection.SetSelected(e.Index, e.NewValue == System.Windows.Forms.CheckState.Checked);
+			// The item index is mapped to the selection index, skipping null layers.
+			this.foilSelection.SetSelected(this.SelectionIndexOfItem(e.Index), e.NewValue == System.Windows.Forms.CheckState.Checked);
 			this.FireFoilSelectionChanged(e);
+		}
+
+		private int SelectionIndexOfItem(int itemIndex)
+		{
+			int shown = -1;
+			for (int i = 0; i < this.foilSelection.Count; i++)
+			{
+				if (this.foilSelection.GetFoil(i) != null && ++shown == itemIndex)
+				{
+					return i;
+				}
+			}
+			return itemIndex;
 		}
 	}
 }
