@@ -259,8 +259,8 @@ namespace Brivelin.CyCore.Graphics2D {
 				// modify if settings differ
 				if ((!Util.NearZero(fillProps.Width) && !Util.NearEqual(oldWidth, fillProps.Width)) 
 					|| (!Util.NearZero(fillProps.Height) && !Util.NearEqual(oldHeight, fillProps.Height))) {
-					double scaleWidth = fillProps.Width / oldWidth;
-					double scaleHeight = fillProps.Height / oldHeight;
+					double scaleWidth = Util.NearZero(oldWidth) ? 1d : fillProps.Width / oldWidth;
+					double scaleHeight = Util.NearZero(oldHeight) ? 1d : fillProps.Height / oldHeight;
 
 					var view2d = this.objectFoil as BView2D;
 					if (view2d != null) {
