@@ -335,8 +335,8 @@ namespace Brivelin.CyCore.Graphics2D
 					// Scale factors are the entered size over the current size. For example, a
 					// width of 4 entered for a current width of 2 gives scaleX = 2. A current size
 					// of zero divides by zero.
-					double scaleX = props2D.Width / currentWidth;
-					double scaleY = props2D.Height / currentHeight;
+					double scaleX = Util.NearZero (props2D.Width) ? 1 : props2D.Width / currentWidth;
+					double scaleY = Util.NearZero (props2D.Height) ? 1 : props2D.Height / currentHeight;
 
 					// check for section views
 					BView2D bView = objectFoil as BView2D;
@@ -350,10 +350,10 @@ namespace Brivelin.CyCore.Graphics2D
 							// In a section view the width runs along a horizontal direction set by
 							// the view plane normal. It is split between the world X and Y scales
 							// using the normal's y and x parts, and the height scales the world Z.
-							double scaleWidth = props2D.Width
+							double scaleWidth = Util.NearZero (props2D.Width) ? 1 : props2D.Width
 								* Util.Abs(viewMan2D.ViewPlane.Normal.y)
 								/ bbox.Width;
-							double scaleDepth = props2D.Width
+							double scaleDepth = Util.NearZero (props2D.Width) ? 1 : props2D.Width
 								* Util.Abs(viewMan2D.ViewPlane.Normal.x)
 								/ bbox.Depth;
 
