@@ -200,14 +200,13 @@ namespace Brivelin.CyCore.Graphics2D
 				if ((!Util.NearZero(props.Width)) && (!Util.NearEqual(oldWidth, props.Width)) ||
 					(!Util.NearZero(props.Height)) && (!Util.NearEqual(oldHeight, props.Height)))
 				{
-					// Both radii and the angle are set together, so a changed width also applies
-					// the stored height; for example Width 4 and Height 6 give RadiusX 2 and
-					// RadiusY 3.
+					// Both radii are set together, so a changed width also applies the stored
+					// height; for example Width 4 and Height 6 give RadiusX 2 and RadiusY 3.
 					arc3.RadiusX = 0.5 * props.Width;
 					arc3.RadiusY = 0.5 * props.Height;
-
-					arc3.Angle = props.Angle;
 				}
+
+				arc3.Angle = props.Angle;
 			}
 		}
 		
@@ -514,7 +513,7 @@ namespace Brivelin.CyCore.Graphics2D
 				// YZ case, it is measured along y.
 				double dist = poly.GetPolygonPlane().Normal.x;
 					
-				if (Util.NearZero(dist))
+				if (!Util.NearZero(dist))
 				{
 					bYZPlane = (true);
 				}
@@ -797,7 +796,7 @@ namespace Brivelin.CyCore.Graphics2D
 			{	
 				double dist = poly.GetPolygonPlane().Normal.x;
 					
-				if (Util.NearZero(dist))
+				if (!Util.NearZero(dist))
 				{
 					bYZPlane = (true);
 				}
