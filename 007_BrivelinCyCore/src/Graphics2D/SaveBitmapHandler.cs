@@ -119,6 +119,7 @@ namespace Brivelin.CyCore.Graphics2D
 			// Let's draw into this bitmap
 			if (!viewMap.DrawAllToImage(renderImage))
 			{
+				renderImage.Dispose();
 				return false;
 			}
 
@@ -142,10 +143,12 @@ namespace Brivelin.CyCore.Graphics2D
 				ep.Param[0] = new EncoderParameter(Encoder.Quality, (long) props.Compression);
 
 				renderImage.Save(props.FileName, info, ep);
+				renderImage.Dispose();
 			}
 			else
 			{
 				renderImage.Save(props.FileName, props.CurrentFileFormat);
+				renderImage.Dispose();
 			}
 			
 			return true;
