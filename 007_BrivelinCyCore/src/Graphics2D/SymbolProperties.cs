@@ -215,9 +215,9 @@ namespace Brivelin.CyCore.Graphics2D
 				if (symbol.V2DObjects != null)
 				{
 					V2DBoundingBox bb = symbol.V2DObjects.GetBoundingBox();
-					if (!bb.IsEmpty)
+					if (!bb.IsEmpty && bb.Height != 0.0)
 					{
-						// A non-empty box with zero height would divide by zero here.
+						// A non-empty box with zero height falls back to the default.
 						return (bb.Width / bb.Height);
 					}
 				}
