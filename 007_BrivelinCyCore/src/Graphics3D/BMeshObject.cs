@@ -399,9 +399,9 @@ namespace Brivelin.CyCore.Graphics3D
 					{
 						Vector3 pos = visualizationObject.GetWorldPosition();
 						gridHeightZ = Foil.GetDropLevel(pos.x, pos.y, true);
-						// The backdrop level is queried with x and z and the flag false, unlike
+						// The backdrop level is queried with x and y and the flag false, unlike
 						// the grid level, which uses x and y with true.
-						backHeightZ = Foil.GetDropLevel(pos.x, pos.z, false);
+						backHeightZ = Foil.GetDropLevel(pos.x, pos.y, false);
 					}
 
 					// move height depending on the drop mode...
@@ -788,8 +788,8 @@ namespace Brivelin.CyCore.Graphics3D
 								if (infoChunk.ToolTipImage != null)
 								{
 									result.ToolTipImage = (Image)infoChunk.ToolTipImage.Clone();
-									infoChunk.Dispose();
 								}
+								infoChunk.Dispose();
 							}
 						}
 					}
@@ -1406,9 +1406,9 @@ namespace Brivelin.CyCore.Graphics3D
 								// Stretches the symbol so its bounding box matches the mesh
 								// extents in X and Y. Example: a mesh 4 wide and 2 deep with a
 								// symbol box of 2 by 1 gives scale factors 2 and 2. A symbol box
-								// of zero width or height divides by zero here.
-								double scaleX = replacementDim.x / repBox.Width;
-								double scaleY = replacementDim.y / repBox.Height;
+								// of zero width or height keeps factor 1 on that axis.
+								double scaleX = Util.NearZero(repBox.Width) ? 1.0 : replacementDim.x / repBox.Width;
+								double scaleY = Util.NearZero(repBox.Height) ? 1.0 : replacementDim.y / repBox.Height;
 
 								Matrix4 mat = new Matrix4();
 								mat.InitScaled(scaleX, scaleY, 1.0);
