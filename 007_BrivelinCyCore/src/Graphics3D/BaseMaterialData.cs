@@ -588,18 +588,22 @@ namespace Brivelin.CyCore.Graphics3D
 			else
 				refraction = 1;
 
-			// Stored paths are assigned directly without being resolved or checked for existence.
-			// A relative path written by WriteDefaults stays relative here.
+			// Stored paths are resolved against the default paths but not checked for existence.
+			// A relative path written by WriteDefaults becomes absolute again here.
 			option = category.Options["x"];
 			if (option != null && option.Value != null)
 				baseTextureFile = (string)option.Value;
 			else
 				baseTextureFile = string.Empty;
+			if (baseTextureFile.Length > 0)
+				baseTextureFile = IOManager.IORegistry[CyFileType.Image].DefaultPaths.GetAbsolutePath(baseTextureFile) ?? baseTextureFile;
 			option = category.Options["y"];
 			if (option != null && option.Value != null)
 				normalMapFile = (string)option.Value;
 			else
 				normalMapFile = string.Empty;
+			if (normalMapFile.Length > 0)
+				normalMapFile = GetNormalMapAbsolutePath(normalMapFile) ?? normalMapFile;
 			option = category.Options["z"];
 			if (option != null && option.Value != null)
 				normalMapGain = (double)option.Value;
@@ -774,12 +778,13 @@ namespace Brivelin.CyCore.Graphics3D
 					return false;
 
 				// The temporary material is disposed even if writing throws, because the catch
-				// only logs the error. The method still returns true once a file was chosen.
+				// only logs the error. The method returns whether the writer succeeded.
 				IMaterial tmpMat = SceneManager.CreateBaseMaterial();
+				bool result = false;
 				try
 				{
 					CopyValuesTo(tmpMat);
-					bool result = writer.Write(tmpMat, saveMaterialDialog.ChosenFile);
+					result = writer.Write(tmpMat, saveMaterialDialog.ChosenFile);
 				}
 				catch (System.Exception ex)
 				{
@@ -787,7 +792,7 @@ namespace Brivelin.CyCore.Graphics3D
 				}
 				SceneManager.DisposeMaterial(tmpMat);
 
-				return true;
+				return result;
 			}
 			return false;
 		}
