@@ -204,24 +204,36 @@ namespace Brivelin.CyCore.Graphics3D
                     IRenderer      pRenderer = viewMap.Renderer;
                     // One camera is reused for all views and released after the loop.
                     ICameraNode    pCamera   = SceneManager.CreateCameraNode();
-                    foreach (BViewPoint viewPoint in normalViews)
+                    try
                     {
-                        pCamera.Position = viewPoint.Position.Clone() as Vector3;
-                        pCamera.Target = viewPoint.Target.Clone() as Vector3;
-                        pCamera.Up = viewPoint.Up.Clone() as Vector3;
-                        pCamera.Ortho = viewPoint.Ortho;
-                        pCamera.FieldOfView = viewPoint.FieldOfView;
+                        foreach (BViewPoint viewPoint in normalViews)
+                        {
+                            pCamera.Position = viewPoint.Position.Clone() as Vector3;
+                            pCamera.Target = viewPoint.Target.Clone() as Vector3;
+                            pCamera.Up = viewPoint.Up.Clone() as Vector3;
+                            pCamera.Ortho = viewPoint.Ortho;
+                            pCamera.FieldOfView = viewPoint.FieldOfView;
 
-                        // Raytrace only in thread
-                        Bitmap image = pRenderer.RenderToImage(pGraph, pCamera, viewPoint.RenderProps.ImageWidth, viewPoint.RenderProps.ImageHeight);
-                        // The result is ignored; a cancelled save only skips that image.
-                        bool ok = RenderThread.SaveImage(viewPoint, image);
-                        image.Dispose();
+                            // Raytrace only in thread
+                            Bitmap image = pRenderer.RenderToImage(pGraph, pCamera, viewPoint.RenderProps.ImageWidth, viewPoint.RenderProps.ImageHeight);
+                            try
+                            {
+                                // The result is ignored; a cancelled save only skips that image.
+                                bool ok = RenderThread.SaveImage(viewPoint, image);
+                            }
+                            finally
+                            {
+                                image.Dispose();
+                            }
+                        }
                     }
-                    SceneManager.DisposeSceneNode(pCamera);
+                    finally
+                    {
+                        SceneManager.DisposeSceneNode(pCamera);
+                    }
                 }
             }
-            if (raytraceViews.Count > 0)
+            if (raytraceViews.Count > 0 && Application.ActiveView.ViewMap is ViewMap3D)
             {
                 // From here on the work runs asynchronously, so ApplyDataToObject returns true
                 // before raytracing has finished.
@@ -293,6 +305,11 @@ namespace Brivelin.CyCore.Graphics3D
                         // rendering result is saved to it.
                         File.OpenWrite(viewPoint.RenderProps.FileName).Close();
                     }
+                    else
+                    {
+                        File.Create(viewPoint.RenderProps.FileName).Close();
+                        File.Delete(viewPoint.RenderProps.FileName);
+                    }
                 }
                 catch
                 {
@@ -350,71 +367,82 @@ namespace Brivelin.CyCore.Graphics3D
             this.progressData.OverallText    = ResourceHelper.GetString("Graphic3D.Render.RenderProgress");
  
             ICameraNode camera = SceneManager.CreateCameraNode();
-            foreach (BViewPoint viewPoint in this.viewPoints)
+            try
             {
-                this.progressData.CurrentMaximum = 100;
-                this.progressData.CurrentProgress = 0;
-                this.progressData.CurrentText = Path.GetFileName(viewPoint.RenderProps.FileName);
-                base.FireStatusTick(ThreadBaseState.Progress);
-                camera.Position = viewPoint.Position.Clone() as Vector3;
-                camera.Target = viewPoint.Target.Clone() as Vector3;
-                camera.Up = viewPoint.Up.Clone() as Vector3;
-                camera.Ortho = viewPoint.Ortho;
-                camera.FieldOfView = viewPoint.FieldOfView;
-                this.renderer.Resize(viewPoint.RenderProps.ImageWidth, viewPoint.RenderProps.ImageHeight);
+                foreach (BViewPoint viewPoint in this.viewPoints)
+                {
+                    this.progressData.CurrentMaximum = 100;
+                    this.progressData.CurrentProgress = 0;
+                    this.progressData.CurrentText = Path.GetFileName(viewPoint.RenderProps.FileName);
+                    base.FireStatusTick(ThreadBaseState.Progress);
+                    camera.Position = viewPoint.Position.Clone() as Vector3;
+                    camera.Target = viewPoint.Target.Clone() as Vector3;
+                    camera.Up = viewPoint.Up.Clone() as Vector3;
+                    camera.Ortho = viewPoint.Ortho;
+                    camera.FieldOfView = viewPoint.FieldOfView;
+                    this.renderer.Resize(viewPoint.RenderProps.ImageWidth, viewPoint.RenderProps.ImageHeight);
 
-                viewPoint.RaytraceProps.ApplyToRenderer(this.renderer);
+                    viewPoint.RaytraceProps.ApplyToRenderer(this.renderer);
 
-                // Colours left null on the view point keep the last value set, which is either the
-                // active view's colour or a previous view's override.
-                if (viewPoint.RenderProps.BackColor != null)
-                {
-                    this.renderer.BackgroundColor = viewPoint.RenderProps.BackColor;
-                }
-                if (viewPoint.RenderProps.BottomColor != null)
-                {
-                    this.renderer.BottomColor = viewPoint.RenderProps.BottomColor;
-                }
-                if (viewPoint.RenderProps.TopColor != null)
-                {
-                    this.renderer.TopColor = viewPoint.RenderProps.TopColor;
-                }
-                if (viewPoint.RenderProps.LowColor != null)
-                {
-                    this.renderer.LowColor = viewPoint.RenderProps.LowColor;
-                }
-                if (viewPoint.RenderProps.HighColor != null)
-                {
-                    this.renderer.HighColor = viewPoint.RenderProps.HighColor;
-                }
+                    // Colours left null on the view point keep the last value set, which is either the
+                    // active view's colour or a previous view's override.
+                    if (viewPoint.RenderProps.BackColor != null)
+                    {
+                        this.renderer.BackgroundColor = viewPoint.RenderProps.BackColor;
+                    }
+                    if (viewPoint.RenderProps.BottomColor != null)
+                    {
+                        this.renderer.BottomColor = viewPoint.RenderProps.BottomColor;
+                    }
+                    if (viewPoint.RenderProps.TopColor != null)
+                    {
+                        this.renderer.TopColor = viewPoint.RenderProps.TopColor;
+                    }
+                    if (viewPoint.RenderProps.LowColor != null)
+                    {
+                        this.renderer.LowColor = viewPoint.RenderProps.LowColor;
+                    }
+                    if (viewPoint.RenderProps.HighColor != null)
+                    {
+                        this.renderer.HighColor = viewPoint.RenderProps.HighColor;
+                    }
 
-                this.renderer.BackgroundMode = viewPoint.RenderProps.BackMode;
+                    this.renderer.BackgroundMode = viewPoint.RenderProps.BackMode;
 
-                // A new handler is added for every view without removing the old one, so progress
-                // is reported once per subscription.
-                this.renderer.ProgressAbort += new ProgressEventFunc(renderer_ProgressAbort);
+                    // A new handler is added for every view without removing the old one, so progress
+                    // is reported once per subscription.
+                    this.renderer.ProgressAbort += new ProgressEventFunc(renderer_ProgressAbort);
 
-                this.renderer.Render(this.graph, camera);
+                    this.renderer.Render(this.graph, camera);
 
-                Bitmap image = new Bitmap(this.renderer.Target);
-                // Both branches count the view as finished; only a cancelled save moves the
-                // overall bar straight to the view's end position.
-                if(!SaveImage(viewPoint, image))
-                {
-                    image.Dispose();
-                    finishedViews++;
-                    this.progressData.SetRawProgressOverall(finishedViews * 100);
-                }
-                else
-                {
-                    image.Dispose();
-                    finishedViews++;
+                    Bitmap image = new Bitmap(this.renderer.Target);
+                    try
+                    {
+                        // Both branches count the view as finished; only a cancelled save moves the
+                        // overall bar straight to the view's end position.
+                        if(!SaveImage(viewPoint, image))
+                        {
+                            finishedViews++;
+                            this.progressData.SetRawProgressOverall(finishedViews * 100);
+                        }
+                        else
+                        {
+                            finishedViews++;
+                        }
+                    }
+                    finally
+                    {
+                        image.Dispose();
+                    }
                 }
             }
-            SceneManager.DisposeSceneNode(camera);
-            // Disposes the graph cloned in the constructor, so a RenderThread instance can run
-            // only once.
-            SceneManager.DisposeSceneGraph(this.graph);
+            finally
+            {
+                SceneManager.DisposeSceneNode(camera);
+                // Disposes the graph cloned in the constructor, so a RenderThread instance can run
+                // only once.
+                SceneManager.DisposeSceneGraph(this.graph);
+            }
             base.FireStatusTick(ThreadBaseState.Stopping);
             return 0;
         }
