@@ -276,22 +276,22 @@ namespace Brivelin.CyCore.Graphics3D
 			
 			// Each value falls back to its default when the key is absent. Stored coordinates are
 			// in radians, as written by WriteDefaults.
-			string city = cc.GetValue("City", string.Empty);
-			string country = cc.GetValue("Country", string.Empty);
-			double timeZone = cc.GetValue("TimeZone", 0.0);
-			double longitude = cc.GetValue("Longitude", 0.0);
-			double latitude = cc.GetValue("Latitude", 0.0);
-			DateTime time = cc.GetValue("Time", DateTime.Now);
-			bool useSunAndMoon = cc.GetValue("UseSunAndMoon", true);
-			Color ambientColor = cc.GetValue("AmbientColor", Color.LightGoldenrodYellow);
-			double ambientIntensity = cc.GetValue("AmbientIntensity", 0.15);
-			Color sunColor = cc.GetValue("SunColor", Color.White);
-			double sunIntensity = cc.GetValue("SunIntensity", 1.0);
-			Color moonColor = cc.GetValue("MoonColor", Color.WhiteSmoke);
-			double moonIntensity = cc.GetValue("MoonIntensity", 0.1);
-			bool sunAutoOff = cc.GetValue("SunAutoOff", true);
-			bool moonAutoOff = cc.GetValue("MoonAutoOff", true);
-			bool moonCastsShadow = cc.GetValue("MoonCastsShadow", true);
+			city = cc.GetValue("City", string.Empty);
+			country = cc.GetValue("Country", string.Empty);
+			timeZone = cc.GetValue("TimeZone", 0.0);
+			longitude = cc.GetValue("Longitude", 0.0);
+			latitude = cc.GetValue("Latitude", 0.0);
+			time = cc.GetValue("Time", DateTime.Now);
+			useSunAndMoon = cc.GetValue("UseSunAndMoon", true);
+			ambientColor = cc.GetValue("AmbientColor", Color.LightGoldenrodYellow);
+			ambientIntensity = cc.GetValue("AmbientIntensity", 0.15);
+			sunColor = cc.GetValue("SunColor", Color.White);
+			sunIntensity = cc.GetValue("SunIntensity", 1.0);
+			moonColor = cc.GetValue("MoonColor", Color.WhiteSmoke);
+			moonIntensity = cc.GetValue("MoonIntensity", 0.1);
+			sunAutoOff = cc.GetValue("SunAutoOff", true);
+			moonAutoOff = cc.GetValue("MoonAutoOff", true);
+			moonCastsShadow = cc.GetValue("MoonCastsShadow", true);
 			return true;
 		}
 		
@@ -466,10 +466,11 @@ namespace Brivelin.CyCore.Graphics3D
 			// Day of year scaled by 365/366 and truncated to a whole day, so day 366 of a leap
 			// year maps to 365 and day 100 maps to 99.
 			double dniowLat = (int)(time.DayOfYear * 365.0 / 366);
-			// Solar hour: clock time plus an equation-of-time correction in hours, minus longitude
-			// / 15. Longitude is held in radians, so this last term stays very small.
+			// Solar hour: clock time plus an equation-of-time correction in hours, plus longitude
+			// / 15 (east positive, as for the moon). Longitude is held in radians and is converted
+			// to degrees for this term.
 			double rownLpl = time.Hour + (time.Minute / 60.0) + (time.Second / 3600.0) 
-				+ ((0.17 * (Util.Sin(4 * Math.PI * (dniowLat - 80) / 373)) - 0.129 * (Util.Sin(2 * Math.PI * (dniowLat - 8) / 355)))) - (longitude / 15.0);
+				+ ((0.17 * (Util.Sin(4 * Math.PI * (dniowLat - 80) / 373)) - 0.129 * (Util.Sin(2 * Math.PI * (dniowLat - 8) / 355)))) + ((longitude * 180.0 / Math.PI) / 15.0);
 			// Approximate solar declination in radians; 0.4093 rad is about 23.45 degrees, the
 			// tilt of the earth's axis.
 			double kdee = 0.4093 * (Util.Sin(2 * Math.PI * (dniowLat - 81) / 368));
