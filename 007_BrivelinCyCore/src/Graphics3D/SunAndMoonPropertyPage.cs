@@ -600,6 +600,7 @@ namespace Brivelin.CyCore.Graphics3D
             manager.ApplyResources(this.button2, "button2");
             this.button2.Name = "button2";
             this.button2.UseVisualStyleBackColor = true;
+            this.button2.Click += new EventHandler(this.button2_Click);
             manager.ApplyResources(this.label22, "label22");
             this.label22.Name = "label22";
             manager.ApplyResources(this.label30, "label30");
