@@ -93,9 +93,9 @@ namespace Brivelin.CyCore.Graphics3D {
             TextureTransform = workingTextureTransform;
          }
 
-         // U is capped by the height scale and V by the width scale.
-         posU.MaxValue = heightScale.Value;
-         posV.MaxValue = widthScale.Value;
+         // U is capped by the width scale and V by the height scale.
+         posU.MaxValue = widthScale.Value;
+         posV.MaxValue = heightScale.Value;
 
          // Built in a fixed order from identity: inverse scale, then rotation, then offset;
          // changing the order changes the matrix. A width of 2 gives an x scale of 0.5.
