@@ -40,6 +40,10 @@ namespace Brivelin.CyCore.Graphics3D {
             if (components != null) {
                components.Dispose();
             }
+            if (panel != null) {
+               panel.Dispose();
+               panel = null;
+            }
          }
          base.Dispose(disposing);
       }
