@@ -45,6 +45,11 @@ namespace Brivelin.CyCore.Graphics3D
             {
                 if (components != null)
                     components.Dispose();
+                if (m_pMaterial != null)
+                {
+                    SceneManager.DisposeMaterial(m_pMaterial);
+                    m_pMaterial = null;
+                }
             }
             base.Dispose(disposing);
         }
