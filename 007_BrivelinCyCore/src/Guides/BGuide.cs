@@ -32,6 +32,7 @@ namespace Brivelin.CyCore.Guides
             : base(doc)
         {
             ObjectVersion = 1;
+            objectProps.Add(new GuideProperties());
             Type = GuideType.Line;
             m_startPoint = new Vector3();
             m_endPoint = new Vector3();
@@ -304,9 +305,12 @@ namespace Brivelin.CyCore.Guides
             m_centerPoint.Transform(m4);
             // A reflection turns the start-to-end direction the other way round. Swapping the
             // points keeps an arc running the same way from start to end.
-            Vector3 p = new Vector3(m_startPoint);
-            m_startPoint = m_endPoint;
-            m_endPoint = p;
+            if (Type != GuideType.Circle && Type != GuideType.Ellipse)
+            {
+                Vector3 p = new Vector3(m_startPoint);
+                m_startPoint = m_endPoint;
+                m_endPoint = p;
+            }
             Document.ViewManInsert(this, true); // no undo needed, we are inside a undo-entry
         }
         public override void Mirror(Plane plane, bool createUndoEntry)
