@@ -295,8 +295,9 @@ namespace Brivelin.CyCore.Guides
                     }
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                Logging.Log(this, ex.Message, ex, LoggingType.Error);
                 geometryNode.ClearGeometry();
             }
         }
