@@ -37,7 +37,7 @@ namespace Brivelin.CyCore.Guides {
                 case ArcType.ThreePointsDiameter: {
                         var c = Points[0].MidPoint(Points[1]);
                         var r = c.GetDistanceTo(Points[1]);
-                        var arc = new BGuide(document, viewSpecific, GuideType.Arc, guideProperties, Points[0], r, transform.ZAxis);
+                        var arc = new BGuide(document, viewSpecific, GuideType.Arc, guideProperties, c, r, r, Points[1], Points[2], transform.ZAxis);
                         // A view-specific guide belongs only to the view where placement started.
                         // Otherwise it goes onto the given foil.
                         if (arc.IsViewSpecific) { document.InsertExclusively(arc, startViewMap, undoText); }
