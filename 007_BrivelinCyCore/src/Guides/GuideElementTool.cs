@@ -84,8 +84,8 @@ namespace Brivelin.CyCore.Guides
             else
                 this.ellipseType = eType;
 
-            // Every ellipse variant is built with two points here, including ThreePoints.
-            this.inputTool = new GuideEllipseTool(doc, foil, undoText, 2, this.ellipseType, false);
+            // Only the three-point ellipse collects three points; every other ellipse type collects two.
+            this.inputTool = new GuideEllipseTool(doc, foil, undoText, this.ellipseType == Brivelin.CyCore.Tools.ToolEllipse.EllipseType.ThreePoints ? 3 : 2, this.ellipseType, false);
             this.cursor = null;
         }
 
