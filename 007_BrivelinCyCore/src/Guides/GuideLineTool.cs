@@ -331,7 +331,7 @@ namespace Brivelin.CyCore.Guides
 
                 // Without a line snap, parallel types lose their direction until a line is snapped
                 // again.
-                if (lineType == GuideLineType.Parallel || lineType == GuideLineType.ParallelDistance)
+                if ((lineType == GuideLineType.Parallel || lineType == GuideLineType.ParallelDistance) && snapLine == null)
                 {
                     snapDirection.x = 0;
                     snapDirection.y = 0;
@@ -361,6 +361,11 @@ namespace Brivelin.CyCore.Guides
                     {
                         snapLine = null;
                         snapped = false;
+                        if (lineType == GuideLineType.Parallel || lineType == GuideLineType.ParallelDistance)
+                        {
+                            snapDirection.x = 0;
+                            snapDirection.y = 0;
+                        }
                     }
 
                 }
@@ -374,7 +379,7 @@ namespace Brivelin.CyCore.Guides
             {
                 if (this.count == 0)
                 {
-                    Application.StatusbarText = string.Format(@"strCommandInfo1",
+                    Application.StatusbarText = string.Format(ResourceHelper.GetString(@"strCommandInfo1"),
                         ResourceHelper.GetString(@"strFirstPointOfParallelLine"));
                     return;
                 }
@@ -382,7 +387,7 @@ namespace Brivelin.CyCore.Guides
 
             if (this.lineType != GuideLineType.UserDefined && this.lineType != GuideLineType.Central)
             {
-                Application.StatusbarText = string.Format(@"strCommandInfo1",
+                Application.StatusbarText = string.Format(ResourceHelper.GetString(@"strCommandInfo1"),
                         ResourceHelper.GetString(@"strAnotherGuideLine"));
                 return;
             }
