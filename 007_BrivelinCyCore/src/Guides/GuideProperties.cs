@@ -178,8 +178,8 @@ namespace Brivelin.CyCore.Guides
 
             bool success = this.lineProps.WriteDefaults(eventArgs);
 
-            // The result reports only whether the configuration persisted.
-            return category.Configuration.PersistChanges();
+            // The result reports whether both the line style and the configuration were written.
+            return category.Configuration.PersistChanges() && success;
         }
 
         /// <exclude/>
@@ -324,7 +324,7 @@ namespace Brivelin.CyCore.Guides
             this.editLineAngle.BackColor = System.Drawing.Color.Transparent;
             resources.ApplyResources(this.editLineAngle, "editLineAngle");
             this.editLineAngle.Name = "editLineAngle";
-            this.editLineAngle.UseWaitCursor = true;
+            this.editLineAngle.UseWaitCursor = false;
             this.editLineAngle.Value = 1D;
             this.editLineAngle.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Angle;
             this.editLineAngle.ValueChanged += new System.EventHandler(this.OnNonVisualParamChanged);
