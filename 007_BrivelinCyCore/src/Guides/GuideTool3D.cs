@@ -120,7 +120,7 @@ namespace Brivelin.CyCore.Guides
 			{
 				// Vertical...
 				if ( plane.Normal.z < -1e-8 )
-					result *= Matrix34.RotationX(1.0, 0.0);
+					result *= Matrix34.RotationX(-1.0, 0.0);
 				return result;
 			}
 			// After the two rotations the transformed normal may still point along +Z; a 180
