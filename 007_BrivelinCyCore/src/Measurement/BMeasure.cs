@@ -1321,6 +1321,15 @@ namespace Brivelin.CyCore.Measurement
       }
       this.p1.Translate(translation);
       this.p2.Translate(translation);
+      if (this.points != null)
+      {
+        for (int i = 0; i < this.points.Count; i++)
+        {
+          Vector3 moved = (Vector3)this.points[i].Clone();
+          moved.Translate(translation);
+          this.points[i] = moved;
+        }
+      }
     }
     /// <summary>
     /// Measurements are not rotated.
@@ -1795,8 +1804,8 @@ namespace Brivelin.CyCore.Measurement
       {
         if (this.points.Count > 0)
         {
-          this.p1 = this.points[0];
-          this.p2 = this.points[this.points.Count - 1];
+          this.p1 = (Vector3)this.points[0].Clone();
+          this.p2 = (Vector3)this.points[this.points.Count - 1].Clone();
           bool p1Eqp2 = p1.NearEqual(p2);
         }
       }
@@ -1977,27 +1986,34 @@ namespace Brivelin.CyCore.Measurement
         }
       }
         
+      int insertedCount = 0;
       IMeasureLineEnumerator enumMeasurement = this.Lines.GetEnumerator();
       {
         while (enumMeasurement.MoveNext())
         {
           BMeasureLine current = enumMeasurement.Current;
+          BMeasure newMeasurement = null;
+          bool inserted = false;
           try
           {
             if (current == null) continue;
             Vector3 p1 = new Vector3(current.P1);
             Vector3 p2 = new Vector3(current.P2);
-            BMeasure newMeasurement = new BMeasure(Document, this.IsViewSpecific, p1, p2, this.Distance, this.OnLeftSide, MeasureType.Single, new MeasureProperties(this.Props));
+            newMeasurement = new BMeasure(Document, this.IsViewSpecific, p1, p2, this.Distance, this.OnLeftSide, MeasureType.Single, new MeasureProperties(this.Props));
             if (newMeasurement.IsViewSpecific == true)
             {
               // View-specific parts are inserted only when the view of this measure's foil could
               // be found.
               if (viewMap != null)
+              {
                 Document.InsertExclusively(newMeasurement, viewMap, Document.UndoMode.CreateItem);
+                inserted = true;
+              }
             }
             else
             {
               this.Document.Insert(newMeasurement, this.Foil, Document.UndoMode.CreateItem);
+              inserted = true;
             }
           }
           catch (Exception ex)
@@ -2005,11 +2021,16 @@ namespace Brivelin.CyCore.Measurement
             // A failure on one line is logged and the remaining lines are still converted.
             Logging.Log(this, "Error on splitting measurement lines into different ones. Maybe an object in the view is locked", ex.Message, LoggingType.Error);
           }
+          if (inserted)
+            insertedCount++;
+          else if (newMeasurement != null)
+            newMeasurement.Dispose();
         }
       }
     
       Document.DocUndoManager.CloseEntry();
-      Document.Remove(this);
+      if (insertedCount > 0)
+        Document.Remove(this);
     }
 
     #endregion
