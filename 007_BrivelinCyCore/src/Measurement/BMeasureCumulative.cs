@@ -383,8 +383,8 @@ namespace Brivelin.CyCore.Measurement
             Vector2 pv2 = new Vector2(viewMan.WCtoViewManC(P1));
             Vector2 po2 = new Vector2(viewMan.WCtoViewManC(P2));
             // Selection sort by distance from P1 in view coordinates, one crossing per pass.
-            // minDistance starts at the P1-P2 world length, so a crossing not closer than that is
-            // never picked and the loop only ends once every crossing has been removed.
+            // minDistance starts at the P1-P2 world length, so a crossing not closer than that
+            // lies beyond P2 and is never picked; once only such crossings are left, the loop ends.
             while (foundCrossings.Count > 0)
             {
                 bool isStartOrEndPoint = false;
@@ -415,6 +415,8 @@ namespace Brivelin.CyCore.Measurement
                     }
                     foundCrossings.RemoveAt(minIndex);
                 }
+                else
+                    break;
             }
             // Crossings shared by adjacent objects would otherwise show as repeated ticks and
             // labels.
