@@ -66,11 +66,12 @@ namespace Brivelin.CyCore.Measurement
             : base(source)
         {
             parent = source.parent;
-            // The guid is taken from the source's parent. This means the source must have a
-            // parent, otherwise this line throws.
-            parentGuid = source.parent.ObjectGuid;
+            // The guid is taken from the source's parent, or from the source itself while its
+            // parent is not resolved yet, so such a source can be copied as well.
+            parentGuid = (source.parent != null) ? source.parent.ObjectGuid : source.parentGuid;
             p1 = (Vector3)source.p1.Clone();
             p2 = (Vector3)source.p2.Clone();
+            height = source.height;
             drawingPriority = 12;
         }
         //---------------------------------------------------------------------
@@ -110,10 +111,10 @@ namespace Brivelin.CyCore.Measurement
 		public override void GetObjectData(SerializationInfo info, StreamingContext context)
         {
             base.GetObjectData(info, context);
-            // A detached line is saved with an empty guid. OnReconstructReferences treats that
-            // value as "no parent".
+            // A line whose parent is not resolved is saved with its known parent guid, which is
+            // empty for a detached line. OnReconstructReferences treats an empty value as "no parent".
             if (parent == null)
-                info.AddValue("ParentGuid", Guid.Empty);
+                info.AddValue("ParentGuid", parentGuid);
             else
                 info.AddValue("ParentGuid", parent.ObjectGuid);
             info.AddValue("P1", this.p1);
@@ -307,7 +308,7 @@ namespace Brivelin.CyCore.Measurement
                     Vector2 left = l2.SubtractNormalized(l1).PerpendicularedRight();
                     // Moves the midpoint off the dimension line by one text height, scaled to the
                     // view, so that the height label clears a length label centred on the line.
-                    pt = pt.AddedToPoint((viewMan.Scale * (double)text1.RectHeight), left);
+                    pt = pt.AddedToPoint((tp1.TextData.Scaled ? (double)text1.RectHeight : viewMan.Scale * (double)text1.RectHeight), left);
                     mid = viewMan.ViewManCtoWC(new Vector3(pt));
                 }
                 text1.Transformation.Reset();
