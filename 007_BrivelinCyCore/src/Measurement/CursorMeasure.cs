@@ -319,11 +319,10 @@ namespace Brivelin.CyCore.Measurement
                                 return;
                             }
                             // On the last step the whole line is offset, as in the two-point case.
-                            // These Vector2 values are built straight from the 3D points, not
-                            // through L and M as above.
-                            Vector2 v02 = new Vector2(mt.MeasurePoints[0]);
-                            Vector2 ve2 = new Vector2(mt.MeasurePoints[mt.MeasurePoints.Count - 1]);
-                            Vector2 v22 = new Vector2(point);
+                            // These Vector2 values are built through WorldCtoViewManC and ViewManCtoWorldC as above.
+                            Vector2 v02 = viewMap2D.WorldCtoViewManC(mt.MeasurePoints[0]);
+                            Vector2 ve2 = viewMap2D.WorldCtoViewManC(mt.MeasurePoints[mt.MeasurePoints.Count - 1]);
+                            Vector2 v22 = viewMap2D.WorldCtoViewManC(point);
 
                             Vector2 vector12 = ve2.SubtractNormalized(v02);
                             Vector2 v32 = v22.AddedToPoint(1.0, vector12);
@@ -348,8 +347,8 @@ namespace Brivelin.CyCore.Measurement
                                 v22 = v02.AddedToPoint(dx, vector22);
                                 v32 = ve2.AddedToPoint(dx, vector22);
 
-                                mt.P1 = new Vector3(v22);
-                                mt.P2 = new Vector3(v32);
+                                mt.P1 = viewMap2D.ViewManCtoWorldC(v22);
+                                mt.P2 = viewMap2D.ViewManCtoWorldC(v32);
                                 // The result of this conversion is discarded. The trace below
                                 // converts the points itself.
                                 viewMap.WCtoDC(mt.P1);
