@@ -1030,7 +1030,7 @@ namespace Brivelin.CyCore.Measurement
                         {
                             if(isHeightMeasurement)
                             {
-                                render += "±";
+                                render += (int)showValue == 0 ? "±" : ((int)showValue > 0 ? "+" : "");
                             }
                             render += string.Format("{0:d0}", (int)showValue);
                         }
@@ -1073,7 +1073,7 @@ namespace Brivelin.CyCore.Measurement
                                 }
                                 else if( dcmPart >= 0.75)
                                 {
-                                    intPart++;
+                                    intPart += System.Math.Sign(presentationValue);
                                 }
                                 render += string.Format( "{0:d0}", intPart);
                                 
@@ -1096,7 +1096,7 @@ namespace Brivelin.CyCore.Measurement
                                 }
                                 else if( decDcmPart >= 0.75)
                                 {
-                                    showValue += 0.01;
+                                    showValue += System.Math.Sign(presentationValue) * 0.01;
                                 }
 
                                 // Heights get a "±" prefix near zero and a "+" prefix when
@@ -1115,11 +1115,11 @@ namespace Brivelin.CyCore.Measurement
                                 render += string.Format("{0:f2}", showValue);
 
                             }
-                            // Appends "mm" and marks the last character of the text as
-                            // superscript.
+                            // Appends the half-centimetre digit "5" and marks the last character
+                            // of the text as superscript.
                             if( superscript)
                             {
-                                render += "mm";
+                                render += "5";
                                 int index = render.Length -1;
                                 this.TextModifier = new V2DTextModifier();
                                 this.TextModifier.AddModification( index, V2DTextModificationType.Superscript);
@@ -1191,7 +1191,7 @@ namespace Brivelin.CyCore.Measurement
                 {
                     // Values below 1 m in the DIN centimetre form are written as centimetres, so
                     // the token is switched to "cm" to match.
-                    if( this.ConformDIN1356 && this.MeterAndCentimeter && Brivelin.CyMath.Util.Abs(presentationValue) < 1.0)
+                    if( this.ConformDIN1356 && this.MeterAndCentimeter && !isHeightMeasurement && Brivelin.CyMath.Util.Abs(presentationValue) < 1.0)
                     {
                         presentationUnitToken = "cm";
                     }
