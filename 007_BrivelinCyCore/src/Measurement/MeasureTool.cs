@@ -195,9 +195,12 @@ namespace Brivelin.CyCore.Measurement
 							// is taken off Points and does not become a measured point.
 							Points.RemoveAt(Points.Count - 1);
 						}
-						// This pops the line constraint pushed by ShowPreview. The pop does not
-						// check which constraint is on top, unlike RemovePreview.
-						ToolConstraintStack.Pop();
+						// This pops the line constraint pushed by ShowPreview. As in RemovePreview,
+						// it is popped only if it is still on top.
+						if(constraintLine != null && object.ReferenceEquals(constraintLine, ToolConstraintStack.Peek())) {
+							ToolConstraintStack.Pop();
+							constraintLine = null;
+						}
 						InsertMeasure();
 						Points.Clear();
 						measurePoints.Clear();
@@ -597,6 +600,10 @@ namespace Brivelin.CyCore.Measurement
 			} catch(Exception ex) {
 				Logging.Log(this, A.UA.L(78197), ex, LoggingType.Error);
 				previewMeasure = null;
+				if(object.ReferenceEquals(constraintLine, ToolConstraintStack.Peek())) {
+					ToolConstraintStack.Pop();
+					constraintLine = null;
+				}
 				return;
 			}
 
