@@ -205,6 +205,7 @@ namespace Brivelin.CyCore.Measuring
 				viewMan.InsertText(this, pm, tp.Text, tp.Font, width, height, tp.Angle,
 					tp.Color, tp.LineCount, V2DObjectBehaviorFlags.Visible | V2DObjectBehaviorFlags.Selectable);
 			}
+			gr.Dispose();
 		}
 
 		public override void Insert3DRep(ViewMan3D viewMan)
