@@ -137,8 +137,8 @@ namespace Brivelin.CyCore.Measuring
 			{
 				// The existing offset of the graphics transform is read so it can be added again
 				// after the rotation matrix replaces it.
-				x = (int) gr.Transform.OffsetX;
-				y = (int) gr.Transform.OffsetY;
+				x = (int) transform.OffsetX;
+				y = (int) transform.OffsetY;
 			}
 
 			try
@@ -222,6 +222,7 @@ namespace Brivelin.CyCore.Measuring
 					end.Angle), pF);
 				m.Translate(x, y, MatrixOrder.Append);
 				gr.Transform = m;
+				m.Dispose();
 
 				// The same centre point is used with far and near alignment, so the distance sits
 				// above the line and the angle below.
@@ -236,11 +237,8 @@ namespace Brivelin.CyCore.Measuring
 				//midpoint of p5 and p6
 				dp = p5.MidPoint(p6);
 
-				// The angle is passed through the unit presentation when a unit exists, which the
-				// distance label does not need since FormatValue is used there.
-				d = (unit != null)
-					? unit.GetPresentationValue(Util.RadiansToDegrees(end.Angle))
-					: Util.RadiansToDegrees(end.Angle);
+				// The angle is shown in degrees; the length unit does not apply to it.
+				d = Util.RadiansToDegrees(end.Angle);
 				label = string.Format("CyCore_10266",
 					d, "CyCore_10267");
 
@@ -249,10 +247,15 @@ namespace Brivelin.CyCore.Measuring
 				sf.LineAlignment = StringAlignment.Near;
 
 				gr.DrawString(label, font, Brushes.Black, ctr.X, ctr.Y, sf);
+				sf.Dispose();
 			}
 			finally
 			{
 				gr.Restore(gs);
+				if (transform != null)
+				{
+					transform.Dispose();
+				}
 			}
 		}
 	}
