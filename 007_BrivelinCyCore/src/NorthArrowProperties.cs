@@ -72,14 +72,14 @@ namespace Brivelin.CyCore
             {
                 return rotation;
             }
-            // Only one full turn is removed and only from values above 360 degrees: 7.0 becomes
-            // about 0.717, 13.0 stays above a full turn, and negative values are kept as given.
+            // The value is reduced to a single full turn: 7.0 becomes about 0.717, and negative
+            // values are brought into the range from 0 up to one full turn.
             set
             {
-                rotation = value;
-                if (rotation > Util.DegreesToRadians(360))
+                rotation = value % Util.DegreesToRadians(360);
+                if (rotation < 0)
                 {
-                    rotation -= Util.DegreesToRadians(360);
+                    rotation += Util.DegreesToRadians(360);
                 }
             }
         }
