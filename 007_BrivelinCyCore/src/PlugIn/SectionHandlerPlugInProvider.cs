@@ -91,7 +91,17 @@ namespace Brivelin.CyCore.PlugIn
                         foreach (PlugInData plugInData in _list)
                         {
                             // Load all base object instances
-                            TypeList typeList = new TypeList(plugInData.PlugIn.GetType().Assembly.GetTypes());
+                            Type[] assemblyTypes;
+                            try
+                            {
+                                assemblyTypes = plugInData.PlugIn.GetType().Assembly.GetTypes();
+                            }
+                            catch (System.Reflection.ReflectionTypeLoadException typeLoadEx)
+                            {
+                                // Keep the types that could be loaded.
+                                assemblyTypes = Array.FindAll(typeLoadEx.Types, delegate(Type t) { return t != null; });
+                            }
+                            TypeList typeList = new TypeList(assemblyTypes);
                             foreach (Type objType in typeList)
                             {
                                 foreach (Type inter in objType.GetInterfaces())
