@@ -44,6 +44,8 @@ namespace Brivelin.CyCore.PlugIn
 
 			XmlTextReader reader = new XmlTextReader(this.FileName);
 			reader.XmlResolver = null;
+			try
+			{
             
 			while( reader.Read() )
 			{
@@ -150,6 +152,12 @@ namespace Brivelin.CyCore.PlugIn
 			}
 			// the list file is not kept open once it is read
 			reader.Close();
+
+			}
+			finally
+			{
+				reader.Close();
+			}
 
 			// Validate all plug-ins were loaded
 			PlugInDataList failedList = new PlugInDataList();
