@@ -160,7 +160,10 @@ namespace Brivelin.CyCore.Printing
 			}
 
 			// Print the view now
-			Application.PrintDocument.PrintView(startViewMap);
+			if (!aborted)
+			{
+				Application.PrintDocument.PrintView(startViewMap);
+			}
 
 			return Tool.Result.Done;
 		}
