@@ -238,6 +238,8 @@ namespace Brivelin.CyCore.Quantities
 
             // Requires dissect=true. Each polygon's pieces are joined with Add, and its factor
             // wraps them in brackets.
+            int lengthBeforeAdd = -1;
+            int lengthAfterAdd = -1;
             for (int i = 0; i < this.dissectionResult.Count; i++)
             {
                 DissectionResult3 dissection = this.dissectionResult[i];
@@ -247,7 +249,7 @@ namespace Brivelin.CyCore.Quantities
                 if (areaPolyInfo != null)
                 {
                     // Polygons with a zero factor are skipped entirely, including the trailing
-                    // separator, so the formula can end with a dangling Add.
+                    // separator. A dangling Add left by them is removed after the loop.
                     if (Util.NearZero(areaPolyInfo.ContributionFactor))
                     {
                         continue;
@@ -431,8 +433,15 @@ namespace Brivelin.CyCore.Quantities
                 // Polygons are joined with Add, except after the last one.
                 if (i < this.dissectionResult.Count - 1)
                 {
+                    lengthBeforeAdd = info.Length;
                     info.AppendFormat("{0}", creatorSettings.Add);
+                    lengthAfterAdd = info.Length;
                 }
+            }
+
+            if (lengthAfterAdd >= 0 && lengthAfterAdd == info.Length)
+            {
+                info.Length = lengthBeforeAdd;
             }
 
             // Closes the overall factor bracket opened at the start.
