@@ -267,6 +267,7 @@ namespace Brivelin.CyCore.Quantities
             cubem.SetPresentationDescription (0);
 
             StringBuilder builder = new StringBuilder ();
+            int lengthBeforeAdd = -1;
             for (int ii = 0; ii < this._result.Count; ii++)
             {
                 Solid solid = this._result[ii];
@@ -631,13 +632,16 @@ namespace Brivelin.CyCore.Quantities
                     }
                 }
 
-                // The add sign is left out only after the last part in the list; if the last part
-                // is skipped, the formula ends with a plus sign.
-                if (ii < this._result.Count - 1)
-                {
-                    // don't add add sign at the end
-                    builder.AppendFormat (UA.L (30439) /* [0] + */, settings.Add);
-                }
+                // Every written part is followed by an add sign; the last one is removed after the
+                // loop, so skipped parts leave no plus sign at the end.
+                lengthBeforeAdd = builder.Length;
+                builder.AppendFormat (UA.L (30439) /* [0] + */, settings.Add);
+            }
+
+            // don't add add sign at the end
+            if (lengthBeforeAdd >= 0)
+            {
+                builder.Length = lengthBeforeAdd;
             }
 
             this._formula = builder.ToString ();
