@@ -70,6 +70,7 @@ namespace Brivelin.CyCore.Sections
 			this.sectionData = source.sectionData.Clone() as SectionData;
 			this.objectViewSpecific     = true;
 			this.autoAngle = source.autoAngle;
+			this.foilGuid  = source.foilGuid;
 
 			autoPosition    = new Vector3[2];
 			autoPosition[0] = new Vector3(source.autoPosition[0]);
@@ -385,8 +386,8 @@ namespace Brivelin.CyCore.Sections
 
 		/// <summary>
 		/// Starts at 'A' for letters or 1 for numbers and steps past names already used by other
-		/// sections on the foil; the loop index is capped at 92. Each existing section is tested
-		/// once in list order, so the result depends on that order.
+		/// sections on the foil; the loop index is capped at 92. The scan starts over whenever the
+		/// name changes, so the result does not depend on list order.
 		/// </summary>
 		private string GetNewSectionName(BFoil foil)
 		{
@@ -399,6 +400,7 @@ namespace Brivelin.CyCore.Sections
 
 			if (foil != null)
 			{
+			restart:
 				foreach (BaseObject baseObject in foil.BaseObjectList)
 				{
 					BSection section = baseObject as BSection;
@@ -406,6 +408,7 @@ namespace Brivelin.CyCore.Sections
 					{
 						if (section != this)
 						{
+							char before = newName;
 							for (int i = (int) newName; i < 92; i++)
 							{
 								if (Props.DisplayFormat == SectionDisplayFormat.Letter)
@@ -421,6 +424,8 @@ namespace Brivelin.CyCore.Sections
 
 								newName = (char) i;
 							}
+							if (newName != before)
+								goto restart;
 						}
 					}
 				}
