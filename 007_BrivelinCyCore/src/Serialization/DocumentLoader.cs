@@ -294,6 +294,7 @@ namespace Brivelin.CyCore.Serialization
 						}
 						else if (chunk.ChunkID == BrivelinChunkIDs.CYG_CHUNK_ID_BASEOBJECT)
 						{
+							int stackedBefore = exceptionStack.Exceptions != null ? exceptionStack.Exceptions.Count : 0;
 							tempBaseObject = ReadBaseObjectChunk(chunk);
 							if (tempBaseObject != null && tempFoil != null)
 							{
@@ -312,7 +313,7 @@ namespace Brivelin.CyCore.Serialization
 								FileChunk clonedChunk = (FileChunk)chunk.Clone();
 								if (exceptionStack.Exceptions != null)
 								{
-									if (exceptionStack.Exceptions.Count > 0)
+									if (exceptionStack.Exceptions.Count > stackedBefore)
 									{
 										IDocumentException dce = exceptionStack.Exceptions.Peek() as IDocumentException;
 										if (dce != null)
