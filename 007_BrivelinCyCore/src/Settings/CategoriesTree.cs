@@ -306,6 +306,12 @@ namespace Brivelin.CyCore.Settings
                         (allChildrenAreNotChecked ? CheckState.Unchecked : CheckState.Indeterminate);
             }
 
+            if (checkType != CheckType.UPDATE)
+            {
+                metaTypeNodeList.Clear();
+                CheckAllTagged(this.Nodes);
+            }
+
             if (this.TypeListChanged != null)
                 this.TypeListChanged(this, null);
 
