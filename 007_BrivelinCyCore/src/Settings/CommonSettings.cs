@@ -250,7 +250,7 @@ namespace Brivelin.CyCore.Settings
             this.maxCursorLineCount = configCategory.GetValue<int>(StringEnvironment.CONFIG_VALUE_COMMON_LINECOUNT,500);
 
             // +++++++++++++++++++++++++++++++++++++ Neu genutzte Materialien auslesen
-            for (int i = 1; i <= 20; i++)
+            for (int i = 20; i >= 1; i--)
             {
                 string key = StringEnvironment.CONFIG_VALUE_COMMON_USEDMATERIAL + i.ToString();
                 string value = configCategory.GetValue<string>(key, "");
