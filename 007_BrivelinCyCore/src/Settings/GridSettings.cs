@@ -252,7 +252,7 @@ namespace Brivelin.CyCore.Settings
             //radial
             m_radialGridEnabled = (bool)cat.GetValue<bool>("RadialGrid.EnableGridLines", false);
             // The division is stored as given and read back unconverted.
-            m_radialDivision = (double)cat.GetValue<double>("RadialGrid.Division", 15);
+            m_radialDivision = (double)cat.GetValue<double>("RadialGrid.Division", Util.DegreesToRadians(15));
             m_radialLengthDivision = (bool)cat.GetValue<bool>("RadialGrid.EnableLengthDivision", false);
             m_radialProjectPoint = (bool)cat.GetValue<bool>("RadialGrid.ProjectPoint", true);
 
