@@ -320,6 +320,7 @@ namespace Brivelin.CyCore.Settings
             // 
             resources.ApplyResources(this.m_radialEnableCheckBox, "m_radialEnableCheckBox");
             this.m_radialEnableCheckBox.Name = "m_radialEnableCheckBox";
+            this.m_radialEnableCheckBox.CheckedChanged += new System.EventHandler(this.CheckedChanged);
             // 
             // GridSettingsPage
             // 
