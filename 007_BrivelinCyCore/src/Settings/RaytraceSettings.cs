@@ -23,8 +23,7 @@ namespace Brivelin.CyCore.Settings
             : base(typeof(BView3D), 0)
         {
             // Constructor defaults mirror the fallbacks used when deserializing and when reading
-            // configuration defaults, except environment lighting intensity, which is 1 here but 2
-            // in the deserialization constructor.
+            // configuration defaults.
             this.aaMode = AntialiasMode.None;
 
             this.ambientOcclusion = false;
@@ -73,9 +72,8 @@ namespace Brivelin.CyCore.Settings
             this.ambientOcclusionSamples = Util.Deserialize<int>(info, "AmbientOcclusionSamples", 10);
 
             this.environmentLighting = Util.Deserialize<bool>(info, "EnvironmentLighting", false);
-            // This fallback of 2 differs from the constructor and configuration default of 1, so a
-            // stream without this key yields twice the usual intensity.
-            this.environmentLightingIntensity = Util.Deserialize<double>(info, "EnvironmentLightingIntensity", 2);
+            // This fallback of 1 matches the constructor and configuration default.
+            this.environmentLightingIntensity = Util.Deserialize<double>(info, "EnvironmentLightingIntensity", 1);
             this.environmentLightingSamples = Util.Deserialize<int>(info, "EnvironmentLightingSamples", 20);
             this.environmentLightingShadows = Util.Deserialize<bool>(info, "EnvironmentLightingShadows", true);
 
