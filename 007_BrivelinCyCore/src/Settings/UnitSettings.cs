@@ -335,10 +335,9 @@ namespace Brivelin.CyCore.Settings
 		/// <returns>Object's hash code</returns>
 		public override int GetHashCode()
 		{
-			// units.GetHashCode() is the array's reference hash, so two settings that Equals
-			// treats as equal can still return different hash codes.
-			return (units.GetHashCode()
-				^ unitFlags.GetHashCode()
+			// The units are left out of the hash; settings that Equals treats as equal always
+			// share flags and precision, so they return the same hash code.
+			return (unitFlags.GetHashCode()
 				^ fractionalPrecision.GetHashCode());
 		}
 		#endregion
