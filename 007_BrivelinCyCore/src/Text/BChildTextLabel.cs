@@ -192,7 +192,7 @@ namespace Brivelin.CyCore.Text
         protected override void OnParentChanged(BaseObjectEventArgs eventArgs)
         {
             // Elternklasse Event behandeln lassen
-            base.OnParentTransformed(eventArgs);
+            base.OnParentChanged(eventArgs);
 
             // The text is rebuilt because auto item text and the auto description come from the
             // new parent.
