@@ -147,6 +147,7 @@ namespace Brivelin.CyCore.Text
 			bool showLineAndFill = comboBoxStyle.SelectedIndex > 1;
 			label1.Enabled = showLineAndFill;
 			fillPropertiesPreview.Enabled = showLineAndFill;
+			linePropertiesPreview.Enabled = showLineAndFill;
 		}
 
 		private void InitializeComponent()
