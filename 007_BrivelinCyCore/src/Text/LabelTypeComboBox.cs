@@ -39,12 +39,12 @@ namespace Brivelin.CyCore.Text
 		private void AddLabelEntries(ChildTextLabelType[] labelTypes)
 		{
 			Items.Clear();
-			const string path = "Images.TextLabelType.bmp";
+			const string path = "Images.TextLabelType.";
 			for (int l = 0; l < labelTypes.Length; l++)
 			{
-				// Each bitmap resource name is the path prefix with the enum name appended.
+				// Each bitmap resource name is the path prefix with the enum name and extension appended.
 				int index = Items.Add(new ImageComboBoxItem("",
-						ResourceHelper.LoadBitmap(path + labelTypes[l]), labelTypes[l]));
+						ResourceHelper.LoadBitmap(path + labelTypes[l] + ".bmp"), labelTypes[l]));
 			}
 		}
 	}
