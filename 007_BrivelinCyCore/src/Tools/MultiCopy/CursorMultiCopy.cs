@@ -160,6 +160,8 @@ namespace Brivelin.CyCore.Tools.MultiCopy
 						{
 							visuObject = visuObjectOfCursor;
 						}
+						else
+							SceneManager.DisposeSceneNode(visuObjectOfCursor);
 					}
 				}
 				else
