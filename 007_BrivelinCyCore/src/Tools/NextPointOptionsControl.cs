@@ -37,8 +37,11 @@ namespace Brivelin.CyCore.Tools
             InitializeComponents();
             // The editors start from the tool's current values, overwriting the value of 1 set
             // during initialization.
-            distanceEdit.Value = NextPointTool.CurrentDistance;
-            angleEdit.Value = NextPointTool.CurrentAngle;
+            if (NextPointTool != null)
+            {
+                distanceEdit.Value = NextPointTool.CurrentDistance;
+                angleEdit.Value = NextPointTool.CurrentAngle;
+            }
 
             Tool t = parentTool as Tool;
             if (t != null)
