@@ -1262,9 +1262,14 @@ namespace Brivelin.CyCore.Tools
    #region non virtual methods
       public void RemoveAllTemporaryHowButtons()
       {
-         // RemoveTemporaryHowButton removes items from tempHowButtonGuids while this loop is
-         // enumerating it.
+         // RemoveTemporaryHowButton removes items from tempHowButtonGuids, so a copy of the
+         // list is enumerated.
+         System.Collections.Generic.List<Guid> guids = new System.Collections.Generic.List<Guid>();
          foreach(Guid guid in tempHowButtonGuids)
+         {
+            guids.Add(guid);
+         }
+         foreach(Guid guid in guids)
          {
             RemoveTemporaryHowButton(guid);
          }
@@ -1456,9 +1461,9 @@ namespace Brivelin.CyCore.Tools
 
          Application.StatusbarText = string.Empty;
 
-         // The window is closed only when this tool has an options control, because it is shared
-         // with other tools.
-         if (optionsControl != null)
+         // The window is closed only when this tool has an options control that is not permanent,
+         // because it is shared with other tools.
+         if (ShouldCloseToolOptionsWindow)
          {
             Application.CloseToolOptionsWindow();
          }
