@@ -256,7 +256,7 @@ namespace Brivelin.CyCore.Tools
             {
                 bool ret = false;
 
-                Vector3 temp = new Vector3(point);
+                Vector3 temp = point != null ? new Vector3(point) : null;
                 foreach (ToolConstraint toolConstraint in toolConstraintCollStack)
                 {
 					if(toolConstraint!=null)
@@ -266,7 +266,10 @@ namespace Brivelin.CyCore.Tools
 					}
                    
                 }
-                point.CopyValuesFrom(temp);
+                if (point != null)
+                    point.CopyValuesFrom(temp);
+                else
+                    point = temp;
                 return ret;
             }
             else
