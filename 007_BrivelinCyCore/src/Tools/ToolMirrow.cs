@@ -24,14 +24,15 @@ namespace Brivelin.CyCore.Tools
             : base(doc, foil, null, null, ExclusiveMode.Exclusive)
         {
             this.axis = axis;
+            this.withReferencePoint = withReferencePoint;
             restrictToWorkingPlane = false;
             transformableObjects = new BaseObjectCollList();
 
-            // Only objects that can be mirrored about at least one axis are collected; the rest of
+            // Only objects that can be mirrored about the tool's axis are collected; the rest of
             // the selection is ignored.
             foreach (BaseObject b in document.SelectedObjects)
             {
-                if (!b.IsMutableBy(Modifications.MirrowX) && !b.IsMutableBy(Modifications.MirrowY))
+                if (!b.IsMutableBy(axis == eAxis.x ? Modifications.MirrowX : Modifications.MirrowY))
                     continue;
 
                 int result = transformableObjects.Add(b);
