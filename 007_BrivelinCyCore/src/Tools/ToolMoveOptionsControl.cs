@@ -29,9 +29,12 @@ namespace Brivelin.CyCore.Tools
         public ToolMoveOptionsControl(ToolMove parentTool, bool disableX, bool disableY, bool disableZ) : base(parentTool)
         {
             this.InitializeComponent();
-            this.neDX.Value = this.thisTool.Translation.x;
-            this.neDY.Value = this.thisTool.Translation.y;
-            this.neDZ.Value = this.thisTool.Translation.z;
+            if (this.thisTool != null)
+            {
+                this.neDX.Value = this.thisTool.Translation.x;
+                this.neDY.Value = this.thisTool.Translation.y;
+                this.neDZ.Value = this.thisTool.Translation.z;
+            }
             // An axis the selection cannot move along starts with its editor and checkbox
             // disabled, and the user cannot turn it back on.
             this.neDX.Enabled = !disableX;
