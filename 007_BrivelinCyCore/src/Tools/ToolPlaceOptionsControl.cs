@@ -38,10 +38,13 @@ namespace Brivelin.CyCore.Tools
             : base(parentTool, true)
         {
             InitializeComponents();
-            // The editors start from the tool's values, overwriting the value of 1 set during
-            // initialization.
-            angleEdit.Value = Tool.Angle;
-            angleStepEdit.Value = Tool.AngleStep;
+            // When there is a tool, the editors start from its values, overwriting the value of 1
+            // set during initialization.
+            if (Tool != null)
+            {
+                angleEdit.Value = Tool.Angle;
+                angleStepEdit.Value = Tool.AngleStep;
+            }
         }
         #endregion
 
