@@ -30,6 +30,7 @@ namespace Brivelin.CyCore.Tools
       // View updates are accumulated during the insert and released in finally only if this call
       // disabled them.
       bool hmFlags = this.document.DisableAllViewMans(ViewManEnableToggleFlags.AccumulateUpdates);
+      bool entryOpen = false;
 
 		  try
 		  {
@@ -46,6 +47,7 @@ namespace Brivelin.CyCore.Tools
           clone.Rotate(clone.Transformation.Matrix.Origin, Vector3.unitZ, angle, false);
         }
         this.document.DocUndoManager.OpenEntry(UndoManager.UndoType.Inserted, undoText);
+        entryOpen = true;
         // Top views insert onto the foil; other views insert exclusively into their start view
         // map.
         if (startViewMap.ViewMan is ViewManTopView)
@@ -56,10 +58,16 @@ namespace Brivelin.CyCore.Tools
         {
           document.InsertExclusively(clone, startViewMap, Document.UndoMode.CreateItem);
         }
+        entryOpen = false;
         this.document.DocUndoManager.CloseEntry();
 		  }
 		  catch	
 		  {
+			  if (entryOpen)
+			  {
+				  this.document.DocUndoManager.CloseEntry();
+			  }
+			  throw;
 		  }
 		  finally
 		  {
