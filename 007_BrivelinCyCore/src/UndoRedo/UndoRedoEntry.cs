@@ -177,7 +177,7 @@ namespace Brivelin.CyCore.UndoRedo
 			int i = m_objStack.Count;
 			// idx walks the per-object data lists (Vector3List or resize list) from the end, in
 			// step with the stack pops. An element that is skipped because its object was not
-			// found does not advance idx.
+			// found still advances idx.
 			int idx = i - 1;
 			BaseObject nObj = null, pObj = null;
 			BaseObject pActionObj;
@@ -237,9 +237,12 @@ namespace Brivelin.CyCore.UndoRedo
 						Guid clonedGuid = (Guid) m_clonedObjStack.Pop ();
 						pActionObj = m_manager.Document.FindBaseObjectByGuid (clonedGuid) as BaseObject;
 						// An object that no longer exists in the document is skipped for transform
-						// types.
+						// types, together with its per-object data slot.
 						if (pActionObj == null)
+						{
+							idx--;
 							continue;
+						}
 					}
 					else
 					{
@@ -450,9 +453,12 @@ namespace Brivelin.CyCore.UndoRedo
 						{
 							// The objects were collected in pop order, which is newest first.
 							// Reversing them restores the recording order that the vector and data
-							// lists use.
+							// lists use. The vectors are reversed the same way.
 							undoRedoList.Reverse ();
-							m_manager.Document.MoveObjects (undoRedoList, vectors, false);
+							Vector3List orderedVectors = new Vector3List ();
+							for (int k = undoRedoList.Count - 1; k >= 0; k--)
+								orderedVectors.Add (vectors[k]);
+							m_manager.Document.MoveObjects (undoRedoList, orderedVectors, false);
 							break;
 						}
 					case UndoManager.UndoType.Rotated:
