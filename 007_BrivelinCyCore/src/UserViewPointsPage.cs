@@ -188,7 +188,7 @@ namespace Brivelin.CyCore
         // Cleared first so unchecking a node drops it from the removal set.
         _list.Clear();
 
-        foreach (UltraTreeNode node in this._treeViewViewPtList.Nodes[0].Nodes) {
+        if (this._treeViewViewPtList.Nodes.Count > 0) foreach (UltraTreeNode node in this._treeViewViewPtList.Nodes[0].Nodes) {
           StringObjectPair pair = (StringObjectPair)node.Tag;
           //checked nodes are collected for removal
           if(node.CheckedState == System.Windows.Forms.CheckState.Checked) {
