@@ -28,6 +28,7 @@ namespace Brivelin.CyCore.V2D
         //	*****
         //	*	PROTECTED
         protected MarkerProperties(SerializationInfo info, StreamingContext context)
+            : base(info, context)
         {
             // The key must match the one written in GetObjectData and the option name used by
             // ReadDefaults and WriteDefaults, otherwise stored colours are not found.
