@@ -72,8 +72,8 @@ namespace Brivelin.CyCore.V2D
                 if (brush != null)
                 {
                     using (brush)
+                    using (GraphicsPath gPath = new GraphicsPath())
                     {
-                        GraphicsPath gPath = new GraphicsPath();
                         List<Point> points = new List<Point>();
                         foreach (Poly2 poly in poly.Contours)
                         {
