@@ -93,7 +93,7 @@ namespace Brivelin.CyCore.V2D
             try
             {
                 // Returns null rather than an empty list. Callers such as GetBoundingBox
-                // dereference the result.
+                // must check the result.
                 if (!Visible && !DrawSelectedOnly) return null;
 
                 if (!(Application.ActiveViewMap is ViewMap2D))
@@ -124,6 +124,7 @@ namespace Brivelin.CyCore.V2D
                         pfarray[i] = linePoints[i];
                     }
                     m.TransformPoints(pfarray);
+                    m.Dispose();
 
                     // N points give N-1 segments. Zero or one point gives an empty list.
                     for (int i = 1; i < pfarray.Length; i++)
@@ -146,10 +147,11 @@ namespace Brivelin.CyCore.V2D
     
         public override V2DBoundingBox GetBoundingBox(ViewMan2D viewMan, ViewMap2D viewMap)
         {
-            // Uses GetLines without a null check, so an invisible line or an inactive 2D view
-            // makes this throw.
-            if (!Infinite)
-                return new V2DBoundingBox(GetLines().GetBBox());
+            // When GetLines yields no list (invisible line or inactive 2D view), the base
+            // bounding box is used.
+            Line2List lines = Infinite ? null : GetLines();
+            if (lines != null)
+                return new V2DBoundingBox(lines.GetBBox());
             else
                 return base.GetBoundingBox(viewMan, viewMap);
         }
@@ -245,6 +247,7 @@ namespace Brivelin.CyCore.V2D
             // The matrix works on whole-pixel Point values, so rounding from the view mapping is
             // already applied before rotation.
             m.TransformPoints(points);
+            m.Dispose();
         }
         #endregion
 
