@@ -52,7 +52,7 @@ namespace Brivelin.CyCore.V2D
             // through 315°, eight in all. Lines at θ and θ+π overlap because each line spans both
             // sides of the origin. A division of zero or below would never end this loop.
             double angle = angleDivision;
-            while (angle < 6.283185317179586)
+            while (angle < 2.0 * Math.PI && !Util.NearZero(2.0 * Math.PI - angle))
             {
                 Line2 rotatedLine = new Line2(initialLine);
                 rotatedLine.Rotate(angle);
