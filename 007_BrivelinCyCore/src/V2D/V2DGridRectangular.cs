@@ -144,8 +144,9 @@ namespace Brivelin.CyCore.V2D
                         if (x <= ur.x)
                         {
                             int loopCounter2 = 0;
-                            for (y = origin.y; y >= ll.y; y -= stepY)
+                            for (y = origin.y; y >= ll.y && loopCounter2 < 10000; y -= stepY)
                             {
+                                loopCounter2++;
                                 if (y <= ur.y)
                                 {
                                     Point dcPos = viewMap.ViewManCtoDC(new Vector2(x, y));
