@@ -47,11 +47,11 @@ namespace Brivelin.CyCore.V2D
 
 
         /// <summary>
-        /// Copy constructor does not call Calculate, so angle keeps its default of zero unless the
-        /// base copy sets it through other means.
+        /// Copy constructor does not call Calculate; it takes the angle from the source.
         /// </summary>
         public V2DImage(V2DImage source)
             : base(source) {
+            this.angle = source.angle;
         }
 
 
@@ -62,6 +62,7 @@ namespace Brivelin.CyCore.V2D
 
         protected V2DImage(SerializationInfo info, StreamingContext context)
             : base(info, context) {
+            Calculate();
         }
         #region V2DObject member
         public override BaseObject CreateBaseObject(ViewMan2D viewMan2D) {
@@ -100,8 +101,8 @@ namespace Brivelin.CyCore.V2D
             try {
                 Brush brush = fillProperties.CreateBrush();
                 if (brush != null) {
-                    using (brush) {
-                        GraphicsPath gp = new GraphicsPath();
+                    using (brush)
+                    using (GraphicsPath gp = new GraphicsPath()) {
 
                         Poly2 contour = poly.Contours[0];
                         System.Drawing.Point[] points = null;
@@ -133,6 +134,7 @@ namespace Brivelin.CyCore.V2D
                             mat.Rotate((float)(angle), MatrixOrder.Append);
                             mat.Translate(points[0].X, (float)points[0].Y, MatrixOrder.Append);
                             textureBrush.Transform = mat;
+                            mat.Dispose();
                             V2DPolygon.ScaleTextureToPrinterPage(graphics, textureBrush);
                         }
                         
