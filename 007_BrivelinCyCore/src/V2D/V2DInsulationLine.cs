@@ -62,8 +62,9 @@ namespace Brivelin.CyCore.V2D
         public V2DInsulationLine(V2DInsulationLine source)
             : base(source)
         {
-            // line2 is not copied here, so a clone has no second line and GetInsulationPoly would
-            // dereference null.
+            // The second line is copied so the clone can build its insulation polygon.
+            if (source.line2 != null)
+                line2 = source.line2.Clone() as Line2;
             deviations.CopyValuesFrom(source.deviations);
             linePoints = new BaseList<PointF>(source.linePoints);
         }
@@ -133,6 +134,7 @@ namespace Brivelin.CyCore.V2D
                         pfarray[i] = linePoints[i];
                     }
                     m.TransformPoints(pfarray);
+                    m.Dispose();
 
                     return pfarray;
                 }
@@ -179,8 +181,8 @@ namespace Brivelin.CyCore.V2D
         {
             try
             {
-                // Returns null for hidden objects or a non-2D view. GetBoundingBox does not check
-                // for null.
+                // Returns null for hidden objects or a non-2D view. GetBoundingBox then falls back
+                // to the base box.
                 if (!Visible && !DrawSelectedOnly) return null;
 
                 if (!(Application.ActiveViewMap is ViewMap2D))
@@ -206,6 +208,7 @@ namespace Brivelin.CyCore.V2D
                         pfarray[i] = linePoints[i];
                     }
                     m.TransformPoints(pfarray);
+                    m.Dispose();
 
                     for (int i = 1; i < pfarray.Length; i++)
                     {
@@ -227,9 +230,10 @@ namespace Brivelin.CyCore.V2D
 
         public override V2DBoundingBox GetBoundingBox(ViewMan2D viewMan, ViewMap2D viewMap)
         {
-            // Throws when GetLines returns null.
-            if (!Infinite)
-                return new V2DBoundingBox(GetLines().GetBBox());
+            // Falls back to the base box when GetLines returns null.
+            Line2List lines = Infinite ? null : GetLines();
+            if (lines != null)
+                return new V2DBoundingBox(lines.GetBBox());
             else
                 return base.GetBoundingBox(viewMan, viewMap);
         }
@@ -453,6 +457,7 @@ namespace Brivelin.CyCore.V2D
                 points[i] = viewMap.ViewManCtoDC(p);
             }
             m.TransformPoints(points);
+            m.Dispose();
         }
         #endregion
 
