@@ -135,9 +135,9 @@ namespace Brivelin.CyCore.V2D {
 
     public override V2DBoundingBox GetDrawingRect(ViewMan2D viewMan, ViewMap2D viewMap) {
 
-      V2DBoundingBox drawingRect = GetBoundingBox(viewMan, viewMap);
-      // Inflate is called on that same stored box, so every call makes the bounds grow by
-      // width/1000 again; for a width of 5 each call adds 0.005.
+      V2DBoundingBox drawingRect = new V2DBoundingBox(GetBoundingBox(viewMan, viewMap));
+      // Inflate is called on a copy of the stored box, so the bounds grow by width/1000 only in
+      // the returned rect; for a width of 5 that adds 0.005.
       drawingRect.Inflate(this.lineProperties.Width / 1000.0);
       return (drawingRect);
     }
