@@ -252,7 +252,7 @@ namespace Brivelin.CyCore.V2D
 			disableUpdate = false;
 
 			if (viewManager != null)
-				if (renderSymbol != null)
+				if (renderSymbol != null && !viewManager.ObjectV2DDictionary.ContainsKey(renderSymbol))
 					viewManager.InsertRepresentation(renderSymbol);
 
 			if (immediateUpdate)
@@ -324,6 +324,8 @@ namespace Brivelin.CyCore.V2D
 
 		private System.Windows.Forms.Timer		formTimer;
 
+		private ContextMenu						lastContextMenu;
+
 		protected Document						viewDocument;
 
 		protected ViewMap2D						viewMap;
@@ -353,6 +355,13 @@ namespace Brivelin.CyCore.V2D
 				try {
 				if( disposing ) {
 					components?.Dispose();
+					formTimer?.Dispose();
+					formTimer = null;
+					lastContextMenu?.Dispose();
+					lastContextMenu = null;
+					if (viewForm != null) {
+						Term();
+					}
 					if (viewDocument != null) {
 						((IDisposable)viewDocument).Dispose();
 						viewDocument = null;
@@ -471,7 +480,9 @@ namespace Brivelin.CyCore.V2D
 			// The view map fills a new menu on each right-button release; the menu is shown only
 			// if it received items.
 			if ( e.Button == MouseButtons.Right ) {
+				lastContextMenu?.Dispose();
 				ContextMenu	contextMenu = new ContextMenu();
+				lastContextMenu = contextMenu;
 
 				if (viewMap != null)
 					viewMap.OnMouseUp(sender, e, contextMenu);
