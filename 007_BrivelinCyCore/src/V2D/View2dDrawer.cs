@@ -131,7 +131,7 @@ namespace Brivelin.CyCore.V2D
 			// The source bitmap is a fixed 512 by 512 render, scaled to width by height; a
 			// different aspect ratio distorts the picture. Only the thumbnail is returned and it
 			// belongs to the caller.
-			using ( System.Drawing.Image image = new System.Drawing.Bitmap( viewMap.ViewForm.ClientRectangle.Width, viewMap.ViewForm.ClientRectangle.Height ) ) {
+			using ( System.Drawing.Image image = new System.Drawing.Bitmap( sizeRect.Width, sizeRect.Height ) ) {
 				using ( System.Drawing.Graphics g = System.Drawing.Graphics.FromImage( image ) ) {
 					g.Clear( Color.White );
 					OnPaint( g );
