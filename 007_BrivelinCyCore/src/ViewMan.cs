@@ -200,9 +200,14 @@ namespace Brivelin.CyCore
             // Dropping a deleted foil from the excluded set keeps AdjustVisibility from comparing
             // against a foil that no longer exists.
             if (foil != null)
+            {
                 if (viewVisibilities != null)
                     if (viewVisibilities.ExcludedFoils.Contains(foil))
                         viewVisibilities.ExcludedFoils.Remove(foil);
+                if (lastVisibilities != null)
+                    if (lastVisibilities.ExcludedFoils.Contains(foil))
+                        lastVisibilities.ExcludedFoils.Remove(foil);
+            }
         }
         /// <summary>
         /// Called when visibility is adjusted.
