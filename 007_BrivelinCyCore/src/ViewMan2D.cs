@@ -918,6 +918,7 @@ namespace Brivelin.CyCore
                 viewManEnabled = true;
             }//if
             
+            BaseObjectCollList  rebuildList = new BaseObjectCollList();
             foreach (BaseObjectV2DObjectListPair pair in this.baseObjV2dObjListDict)
             {
                 BaseObject      baseObject = pair.Key;
@@ -929,12 +930,17 @@ namespace Brivelin.CyCore
                     // ones whose look depends on the representation flags.
                     if (!(v2dObject is V2DMeshObject))
                         break;
-                    // The old representation is dropped and then rebuilt under the new flags.
-                    // InsertRepresentation only reinserts it if the object is still visible.
-                    this.RemoveBaseObject(baseObject, false);
-                    this.InsertRepresentation(baseObject);
+                    rebuildList.Add(baseObject);
                     break;
                 }//foreach
+            }//foreach
+
+            foreach (BaseObject baseObject in rebuildList)
+            {
+                // The old representation is dropped and then rebuilt under the new flags.
+                // InsertRepresentation only reinserts it if the object is still visible.
+                this.RemoveBaseObject(baseObject, false);
+                this.InsertRepresentation(baseObject);
             }//foreach
 
             if (viewManEnabled)
@@ -1221,9 +1227,8 @@ namespace Brivelin.CyCore
                                                     V2DObjectBehaviorFlags objectBehaviorFlags,
                                                     int priority)
         {
-            // Only the first line is checked for zero length; the second is passed on as given.
-            // Both lines are converted straight to 2D here, without the world to view manager
-            // transform applied to the length check.
+            // Only the first line is checked for zero length; the second is not checked.
+            // Both lines are transformed to view manager coordinates before being converted to 2D.
             Line2               line2dStart = new Line2(new Vector2(this.WCtoViewManC(line1.p1)),
                                                         new Vector2(this.WCtoViewManC(line1.p2)));
 
@@ -1237,7 +1242,7 @@ namespace Brivelin.CyCore
 
             // Forward
             this.InsertLineSegment(baseObject, lineProps, deviationStyle, objectBehaviorFlags, priority,
-                                   new Line2(line1), new Line2(line2));
+                                   line2dStart, new Line2(this.WCtoViewManC(line2)));
         }
 
         // [ ] infinite line
