@@ -457,9 +457,14 @@ namespace Brivelin.CyCore.Views
 		// UpdateViewSelection
 		private void UpdateViewSelection(ItemCheckEventArgs ice)
 		{
-			// ice.Index is used directly as the list index. NewValue holds the state being
+			// ice.Index is mapped to the list index by skipping null views. NewValue holds the state being
 			// applied, because ItemCheck fires before the check state changes.
-			viewSelectionList.SetSelected(ice.Index, ice.NewValue == CheckState.Checked ? true : false);
+			int iListIndex = -1;
+			for (int iItem = -1; iItem < ice.Index; )
+			{
+				if (viewSelectionList.GetView(++iListIndex) != null) iItem++;
+			}
+			viewSelectionList.SetSelected(iListIndex, ice.NewValue == CheckState.Checked ? true : false);
 			FireViewSelectionChanged(ice);
 		}
 	}
