@@ -31,7 +31,7 @@ namespace Brivelin.CyCore.Views
 		{
 			// Each editor's ValueChanged handler writes back into one of these fields, as wired in
 			// InitializeComponent.
-			this.angle = slopeEditor.Value;
+			this.angle = angleEditor.Value;
 		}
 
 		/// <summary>
@@ -39,7 +39,7 @@ namespace Brivelin.CyCore.Views
 		/// </summary>
 		private void   _slotSlopeValueChanged(object source, System.EventArgs e)
 		{
-			this.slope = angleEditor.Value;
+			this.slope = slopeEditor.Value;
 		}
 
 		/// <summary>
@@ -48,8 +48,8 @@ namespace Brivelin.CyCore.Views
 		public void RefreshValues()
 		{
 			// Pushes the stored fields into the editors, for use after setting ViewAngle or Slope.
-			slopeEditor.Value = angle;
-			angleEditor.Value = slope;
+			angleEditor.Value = angle;
+			slopeEditor.Value = slope;
 		}
 
 		/// <summary>
@@ -123,7 +123,7 @@ namespace Brivelin.CyCore.Views
 			this.angleEditor.Name = "angleEditor";
 			this.angleEditor.Value = 1;
 			this.angleEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
-			this.angleEditor.ValueChanged += new System.EventHandler(this._slotSlopeValueChanged);
+			this.angleEditor.ValueChanged += new System.EventHandler(this._slotViewAngleValueChanged);
 			// 
 			// slopeLabel
 			// 
@@ -140,7 +140,7 @@ namespace Brivelin.CyCore.Views
 			this.slopeEditor.Name = "slopeEditor";
 			this.slopeEditor.Value = 1;
 			this.slopeEditor.ValueType = Brivelin.CyGUI.Controls.NumericValueType.Common;
-			this.slopeEditor.ValueChanged += new System.EventHandler(this._slotViewAngleValueChanged);
+			this.slopeEditor.ValueChanged += new System.EventHandler(this._slotSlopeValueChanged);
 			// 
 			// PerspectiveDialog
 			// 
