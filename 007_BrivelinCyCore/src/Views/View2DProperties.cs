@@ -364,6 +364,10 @@ namespace Brivelin.CyCore.Views
 			if (option != null)
 				option.Value = contour3DObjects;
 
+			option = category.Options["SectionHiddenLine", true];
+			if (option != null)
+				option.Value = sectionHiddenLine;
+
 			option = category.Options["ApplyClipFillPropsGenerally", true];
 			if (option != null)
 				option.Value = applyClipFillPropsGenerally;
