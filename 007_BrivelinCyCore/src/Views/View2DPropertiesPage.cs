@@ -172,14 +172,18 @@ public class View2DPropertiesPage :
       _ScaleFrameSize.SelectedIndex = FindCorrFormatSize (props.Scale);
       _ScaleFreeVal.Value           = props.Scale;
       // A scale that matches no preset leaves SelectedIndex at -1. The free value was already
-      // copied above, so only the check box has to be switched. The box is never unchecked here,
-      // so a matching scale leaves it as it was.
+      // copied above, so only the check box has to be switched. A matching scale unchecks the
+      // box so the preset is used.
       if (_ScaleFrameSize.SelectedIndex < 0)
       {
         /* If the scale of the *props does not equal any of the predefined
          *  frame sizes let us assume "freely defined".
          */
         _ScaleFree.Checked          = true;
+      }
+      else
+      {
+        _ScaleFree.Checked          = false;
       }
 
       _Exact3DObjects.Checked       = props.Exact3DObjects;
