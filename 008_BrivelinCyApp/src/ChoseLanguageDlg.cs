@@ -94,24 +94,27 @@ namespace Brivelin.CyApp
               }
               break; // so that neutral cultures don't override the current culture if specified.
             }
-            else if (specificCultures[cultureIndex].Parent != null)
+            else if (specificCultures[cultureIndex].Parent != null && !resources.Contains(specificCultures[cultureIndex].Name))
             {
               // could be neutral culture if the current matches the parent
               if (Path.GetFileName(aspect) == specificCultures[cultureIndex].Parent.Name)
               {
                 // A folder named after the parent (neutral) culture adds the parent instead.
-                // Several specific cultures share one parent, so the same neutral entry can be
-                // added once per specific culture.
-                string choice = string.Format(c_cultureFormat,
-                  specificCultures[cultureIndex].Parent.Name,
-                    specificCultures[cultureIndex].Parent.DisplayName);
-                this.lstboxLanguages.Items.Add(choice);
-                cultures.Add(specificCultures[cultureIndex].Parent);
+                // Several specific cultures share one parent, so the neutral entry is added only
+                // once.
+                if (!cultures.Contains(specificCultures[cultureIndex].Parent))
+                {
+                  string choice = string.Format(c_cultureFormat,
+                    specificCultures[cultureIndex].Parent.Name,
+                      specificCultures[cultureIndex].Parent.DisplayName);
+                  this.lstboxLanguages.Items.Add(choice);
+                  cultures.Add(specificCultures[cultureIndex].Parent);
+                }
                 // Compares the specific culture's name, so a current culture such as "de-AT"
                 // selects the neutral "de" entry it fell back to.
                 if (specificCultures[cultureIndex].Name == currentCulture)
                 {
-                  index = this.lstboxLanguages.Items.Count - 1;
+                  index = cultures.IndexOf(specificCultures[cultureIndex].Parent);
                 }
                 break; // so that neutral cultures don't override the current culture if specified.
               }
@@ -360,9 +363,9 @@ namespace Brivelin.CyApp
           permission.Assert();
           try
           {
-            // Uses the location of the assembly that defines object, so the manifest path is built
-            // from that assembly's directory.
-            codeBase = typeof(object).Assembly.Location;
+            // Uses the location of the executable, so the manifest path is built
+            // from the executable's directory.
+            codeBase = Application.ExecutablePath;
           }
           finally
           {
