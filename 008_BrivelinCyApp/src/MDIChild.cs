@@ -272,7 +272,7 @@ namespace Brivelin.CyApp
         return;
       }
       // otherwise the foil listbox becomes the activeControl and the SelectedIndexChanged will trigger when foil is changed
-      if (!this.MdiParent.ActiveControl.GetType().IsSubclassOf(typeof(MDIChild)) || this.MdiParent.ActiveControl.GetType().IsSubclassOf(typeof(CyBaseChild)))
+      if (this.MdiParent != null && (this.MdiParent.ActiveControl == null || !this.MdiParent.ActiveControl.GetType().IsSubclassOf(typeof(MDIChild)) || this.MdiParent.ActiveControl.GetType().IsSubclassOf(typeof(CyBaseChild))))
       {
         if (this.MdiParent.ActiveMdiChild != null)
           this.MdiParent.ActiveControl = this.MdiParent.ActiveMdiChild;
@@ -431,6 +431,15 @@ namespace Brivelin.CyApp
 
     // timer for the cursor idle duration to show the tooltip.
     private Timer ttTimer;
+
+    protected override void Dispose(bool disposing)
+    {
+      if (disposing && this.components != null)
+      {
+        this.components.Dispose();
+      }
+      base.Dispose(disposing);
+    }
 
     private void Create()
     {
