@@ -35,14 +35,16 @@ namespace Brivelin.CyApp
 		#region UpdateUi
 		public void UpdateUI()
 		{
+			bool beganUpdate = false;
 			try
 			{
 				if (!this.MainToolbarsManager.IsUpdating)
 				{
 					// BeginUpdate is called only if no update is already running, and EndUpdate in
-					// finally only while one is running, so this can run inside another batched
+					// finally only if this method began one, so this can run inside another batched
 					// update.
 					this.MainToolbarsManager.BeginUpdate();
+					beganUpdate = true;
 				}
 
 				// ToolClick events stay off while checked states and enabled flags change, so
@@ -261,7 +263,7 @@ namespace Brivelin.CyApp
 			{
 				this.MainToolbarsManager.EventManager.SetEnabled(ToolbarEventIds.ToolClick, true);
 
-				if(this.MainToolbarsManager.IsUpdating)
+				if(beganUpdate && this.MainToolbarsManager.IsUpdating)
 				{
 					this.MainToolbarsManager.EndUpdate();
 				}
@@ -610,6 +612,11 @@ namespace Brivelin.CyApp
 							}
 						}
 					}
+				}
+
+				if(categoryData.CategoryTools == null)
+				{
+					categoryData.CategoryTools = new ToolsDataList(1);
 				}
 
 				if(parentToolID == Guid.Empty)
