@@ -645,7 +645,7 @@ namespace Brivelin.CyApp
 							
 				// The fullscreen form is sized to the whole bounds of the screen that holds this
 				// window. If no screen is found, the primary screen is used.
-				Screen screen = System.Windows.Forms.Screen.FromRectangle(this.ClientRectangle);
+				Screen screen = System.Windows.Forms.Screen.FromControl(this);
 				if (screen == null)
 				{
 					screen = Screen.PrimaryScreen;
