@@ -319,6 +319,7 @@ namespace Brivelin.CyApp
                 an.Clear();
 
                 //Plug-In을 통해 Resgister된 Category의 CategoryTool를 foreach하며
+                if (catToolsData.CategoryTools != null)
                 foreach (Brivelin.CyCore.PlugIn.ToolsData td in catToolsData.CategoryTools)
                 {
                     var mainTool = bx.Tools[td.ToolID.ToString()];
