@@ -157,9 +157,10 @@ namespace Brivelin.CyApp
                         this.ShowToolMenu(_toolsData, null);
                     }
                 }
+                return true;
             }
-            // Reached even after a handler was invoked, so the caller still goes on processing the
-            // click.
+            // Reached only when no entry in the checked handler list matched, so the caller still
+            // goes on processing the click.
             return false;
         }
 
