@@ -877,10 +877,10 @@ namespace Brivelin.CyApp
             if (e.Button != MouseButtons.Left)
                 return;
 
-            // Left click runs Undo SelectedIndices.Count + 1 times on the active foil's document.
-            // For example, with 3 rows selected it runs Undo 4 times. The popup is closed
+            // Left click runs Undo SelectedIndices.Count times on the active foil's document.
+            // For example, with 3 rows selected it runs Undo 3 times. The popup is closed
             // afterwards.
-            int iSelectedItems = cy.SelectedIndices.Count + 1;
+            int iSelectedItems = cy.SelectedIndices.Count;
             for (int iLoop = 0; iLoop < iSelectedItems; iLoop++)
                 Brivelin.CyCore.Application.ActiveFoil.Document.DocUndoManager.Undo();
 
@@ -908,7 +908,7 @@ namespace Brivelin.CyApp
                 cz.Text = ResourceHelper.GetString(Util.listBoxSoftKeyUndoID);
             else
                 cz.Text = String.Format(
-                    Util.UNDO_COUNT_TEXT_TEMPLATE_ID,
+                    ResourceHelper.GetString(Util.UNDO_COUNT_TEXT_TEMPLATE_ID),
                     cy.SelectedItems.Count,
                     ResourceHelper.GetString(Util.UNDO_MANY_ITEM_TEXT_ID));
         }
