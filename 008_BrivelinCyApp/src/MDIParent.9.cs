@@ -49,9 +49,9 @@ namespace Brivelin.CyApp
             //Only react on left mouse click
             if (e.Button != MouseButtons.Left) return;
 
-            // Runs Redo once more than the number of selected entries, e.g. 2 selected entries
-            // give 3 redo steps, then closes the popup that holds the list.
-            for (int count = dc.SelectedIndices.Count + 1, i = 0; i < count; i++)
+            // Runs Redo once per selected entry, e.g. 2 selected entries give 2 redo steps, then
+            // closes the popup that holds the list.
+            for (int count = dc.SelectedIndices.Count, i = 0; i < count; i++)
             {
                 ((BaseObject)Application.ActiveFoil).Document.DocUndoManager.Redo();
             }
@@ -258,13 +258,15 @@ namespace Brivelin.CyApp
                             ToolsData toolDescriptor,
                             int position)
         {
+            bool beganUpdate = false;
             try
             {
                 // An update is begun only if none is running. The finally block ends the update
-                // whenever one is active, including after the early returns below.
+                // begun here, including after the early returns below.
                 if (!MainToolbarsManager.IsUpdating)
                 {
                     MainToolbarsManager.BeginUpdate();
+                    beganUpdate = true;
                 }
 
                 PopupMenuTool menu = null;
@@ -317,7 +319,7 @@ namespace Brivelin.CyApp
             }
             finally
             {
-                if (MainToolbarsManager.IsUpdating)
+                if (beganUpdate)
                 {
                     MainToolbarsManager.EndUpdate();
                 }
