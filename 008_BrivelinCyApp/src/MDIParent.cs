@@ -495,12 +495,13 @@ namespace Brivelin.CyApp
 
 		protected override void WndProc(ref Message m)
 		{
+			bool wasInsideWndProc = mInsideWndProc;
 			try
 			{
 				// Set only while a WM_CLOSE (0x0010) is being handled by the base window
 				// procedure; IsApplicationClosing reads this flag, so it is true only during that
 				// call.
-				mInsideWndProc = m.Msg == 0x0010;
+				mInsideWndProc = wasInsideWndProc || m.Msg == 0x0010;
 				base.WndProc(ref m);
 				switch (m.Msg)
 				{
@@ -639,9 +640,9 @@ namespace Brivelin.CyApp
 			}
 			finally
 			{
-				// Reset in finally so the closing flag cannot stay set when the base handler or
+				// Restored in finally so the closing flag cannot stay set when the base handler or
 				// the placement code throws.
-				mInsideWndProc = false;
+				mInsideWndProc = wasInsideWndProc;
 			}
 		}
 
