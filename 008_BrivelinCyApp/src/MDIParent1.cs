@@ -547,7 +547,7 @@ namespace Brivelin.CyApp
 		        // eight sub-tools, and those sub-tools pass bj on so the guides code knows which
 		        // family applies. It is set before the button test, so a right click updates it
 		        // too.
-		        bj = tool.Key;
+		        bj = command;
 		        if(button == MouseButtons.Left){
 		            // Example: with the third key checked in am, a left click here re-dispatches
 		            // to that key, which calls OnGuideHow3Click(view, bj).
@@ -637,7 +637,7 @@ namespace Brivelin.CyApp
 		    if(command == A.MR.L(10353)){
 		        // A single-variant family. The sub-tool is revealed and the action starts at once,
 		        // without looking for a checked sub-tool.
-		        bj = tool.Key;
+		        bj = command;
 		        if(button == MouseButtons.Left){
 		            ToolBase rectTool = bz.Tools[A.MR.L(10372)];
 		            if(rectTool != null){
@@ -659,7 +659,7 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(10399)){
 		        // Sets bj for the circle sub-tools in the same way as the other guide families.
-		        bj = tool.Key;
+		        bj = command;
 		        if(button == MouseButtons.Left){
 		            string[] keys = { A.MR.L(10422), A.MR.L(10453), A.MR.L(10484), A.MR.L(10515), A.MR.L(10546), A.MR.L(10577) };
 		            ShowSubTools(keys);
@@ -726,7 +726,7 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(10608)){
 		        // Sets bj for the ellipse sub-tools.
-		        bj = tool.Key;
+		        bj = command;
 		        if(button == MouseButtons.Left){
 		            string[] keys = { A.MR.L(10633), A.MR.L(10666), A.MR.L(10699) };
 		            ShowSubTools(keys);
@@ -766,7 +766,7 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(10732)){
 		        // Sets bj for the twelve 3D guide sub-tools.
-		        bj = tool.Key;
+		        bj = command;
 		        if(button == MouseButtons.Left){
 		            string[] keys = { A.MR.L(10755), A.MR.L(10778), A.MR.L(10801), A.MR.L(10824), A.MR.L(10847), A.MR.L(10870), A.MR.L(10893), A.MR.L(10916), A.MR.L(10939), A.MR.L(10962), A.MR.L(10987), A.MR.L(11012) };
 		            ShowSubTools(keys);
@@ -1304,7 +1304,7 @@ namespace Brivelin.CyApp
 		        return true;
 		    }
 		    if(command == A.MR.L(7355)){
-		        if(button == MouseButtons.Left && document != null){
+		        if(button == MouseButtons.Left && document != null && document.SelectedObjects != null && document.SelectedObjects.Count > 0){
 		            Brivelin.CyCore.Editing.AssignProperties.AssignProperties.AssignObjectProperties(document.SelectedObjects[0]);
 		        }
 		        return true;
