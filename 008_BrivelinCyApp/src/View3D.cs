@@ -74,6 +74,16 @@ namespace Brivelin.CyApp
             this.m_wtPanel.UpdateInterval = 20;
         }
 
+        protected override CreateParams CreateParams
+        {
+            get
+            {
+                CreateParams cp = base.CreateParams;
+                cp.ClassStyle = cp.ClassStyle | (int)WindowClassStyles.CS_HREDRAW | (int)WindowClassStyles.CS_VREDRAW | (int)WindowClassStyles.CS_OWNDC;
+                return cp;
+            }
+        }
+
         /// <summary>
         /// Determines if a view is capable of drawing graphics
         /// </summary>
