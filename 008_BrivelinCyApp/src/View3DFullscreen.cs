@@ -21,6 +21,7 @@ namespace Brivelin.CyApp
     {
         private WalkthroughButton m_btnExit;
         private WalkthroughPanel m_wtPanel;
+        private ContextMenu m_ctxMenu;
 
         internal View3DFullscreen () : this(null, null, null)
         {
@@ -75,6 +76,16 @@ namespace Brivelin.CyApp
             }
         }
 
+        protected override CreateParams CreateParams
+        {
+            get
+            {
+                CreateParams cp = base.CreateParams;
+                cp.ClassStyle = cp.ClassStyle | (int)WindowClassStyles.CS_HREDRAW | (int)WindowClassStyles.CS_VREDRAW | (int)WindowClassStyles.CS_OWNDC;
+                return cp;
+            }
+        }
+
 
         #region View Events
 
@@ -123,6 +134,11 @@ namespace Brivelin.CyApp
                 viewMap.OnClosed(sender, e);
             }
             viewMap = null;
+            if (m_ctxMenu != null)
+            {
+                m_ctxMenu.Dispose();
+                m_ctxMenu = null;
+            }
         }
 
         /// <summary>
@@ -149,7 +165,12 @@ namespace Brivelin.CyApp
                 // cursor only if the map added items, so a map that adds none shows no menu.
                 if (e.Button == MouseButtons.Right)
                 {
+                    if (m_ctxMenu != null)
+                    {
+                        m_ctxMenu.Dispose();
+                    }
                     ContextMenu ctxMenu = new ContextMenu();
+                    m_ctxMenu = ctxMenu;
                     viewMap.OnMouseUp(sender, e, ctxMenu);
                     if (ctxMenu.MenuItems.Count > 0)
                     {
