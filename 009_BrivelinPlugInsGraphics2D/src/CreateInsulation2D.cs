@@ -179,9 +179,8 @@ namespace Brivelin.PlugIns.Graphics2D
 
 		bool AddInsulationJO()
 		{
-			// Unlike the line tool, this uses the current view rather than the start view to find
-			// the 2D view manager.
-			ViewMan2D vm2 = currentViewMap.ViewMan as ViewMan2D;
+			// Like the line tool, this uses the start view to find the 2D view manager.
+			ViewMan2D vm2 = startViewMap.ViewMan as ViewMan2D;
 			if (vm2 == null)
 			{
 				return false;
