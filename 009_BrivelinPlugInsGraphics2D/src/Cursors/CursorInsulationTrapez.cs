@@ -75,6 +75,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
             finally
             {
                 graphics.Restore(theState);
+                transformMatrix.Dispose();
             }
         }
 
