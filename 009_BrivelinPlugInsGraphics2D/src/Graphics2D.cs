@@ -234,11 +234,12 @@ namespace Brivelin.PlugIns.Graphics2D
 			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("RectCenterWidthHeight");
 			toolSub.ToolTipText = toolSub.ToolName;
-			// The "RectCenterWidthHeight" entry uses the Radius icon and calls AddRectClick, which
-			// creates a Corners rectangle. The next entry is wired the other way round, so check
-			// both entries when changing either one.
-			toolSub.ToolImageIndex = iMenuIndexSetRadius;
-			toolSub.ToolClickHandler = new ToolClickEventHandler(AddRectClick);
+			// The "RectCenterWidthHeight" entry uses the Angle icon and calls
+			// AddRectCenterWidthHeightClick, which creates a CenterWidthHeight rectangle. The next
+			// entry uses the Radius icon and creates a Corners rectangle, so check both entries
+			// when changing either one.
+			toolSub.ToolImageIndex = iMenuIndexSetAngle;
+			toolSub.ToolClickHandler = new ToolClickEventHandler(AddRectCenterWidthHeightClick);
 			tool.SubOrHowTools.Add(toolSub);
 
 			// Pop-up-Tool
@@ -246,10 +247,10 @@ namespace Brivelin.PlugIns.Graphics2D
 			toolSub.ToolType = ToolsData.TypeOfTool.PopupButton;
 			toolSub.ToolName = ResourceHelper.GetString("RectLowerLeftUpperRigth");
 			toolSub.ToolTipText = toolSub.ToolName;
-			toolSub.ToolImageIndex = iMenuIndexSetAngle;
-			// The "RectLowerLeftUpperRigth" entry calls AddRectCenterWidthHeightClick, which
-			// creates a CenterWidthHeight rectangle.
-			toolSub.ToolClickHandler = new ToolClickEventHandler(AddRectCenterWidthHeightClick);
+			toolSub.ToolImageIndex = iMenuIndexSetRadius;
+			// The "RectLowerLeftUpperRigth" entry calls AddRectClick, which
+			// creates a Corners rectangle.
+			toolSub.ToolClickHandler = new ToolClickEventHandler(AddRectClick);
 			int idOfSubSubTool = tool.SubOrHowTools.Add(toolSub);
 
 			// Rechteck-Properties registrieren
@@ -461,8 +462,9 @@ namespace Brivelin.PlugIns.Graphics2D
 			toolp.ToolClickHandler = new ToolClickEventHandler(AddLineElementToolMenuClick);
 			plugInHost.ModificationToolbarAddTool(ResourceHelper.GetString("NewCategorie1"), iMenuIndexSet, imageList, toolp);
 
-			// This is a static event on BaseProperties and the handler is static. Each call to
-			// Initialize adds the handler again; Dispose never removes it.
+			// This is a static event on BaseProperties and the handler is static. Any earlier
+			// subscription is removed first, and Dispose removes it as well.
+			BaseProperties.AddingDialogPages -= BaseProperties_AddingDialogPages;
 			BaseProperties.AddingDialogPages += BaseProperties_AddingDialogPages;
 
 			// Eigenschaftsfenster-Objekte
@@ -512,11 +514,12 @@ namespace Brivelin.PlugIns.Graphics2D
 
 
 		/// <summary>
-		/// Nothing to release here. The static event subscription and the shared image list stay
-		/// alive after Dispose.
+		/// Removes the static event subscription. The shared image list stays alive after
+		/// Dispose.
 		/// </summary>
 		public void Dispose()
 		{
+			BaseProperties.AddingDialogPages -= BaseProperties_AddingDialogPages;
 		}
 
 
