@@ -196,8 +196,8 @@ namespace Brivelin.PlugIns.Graphics2D
                 }
 
                 Graphics g = e.Graphics;
-                // Shapes are fitted to the visible clip area, not the panel size.
-                RectangleF r = g.VisibleClipBounds;
+                // Shapes are fitted to the panel's client area, not the clip area.
+                RectangleF r = this.PreviewPanel.ClientRectangle;
 
                 Brush brush = FillPreview.FillProperties.CreateBrush();
                 if (brush != null)
