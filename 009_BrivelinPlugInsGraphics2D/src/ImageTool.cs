@@ -35,7 +35,7 @@ namespace Brivelin.PlugIns.Graphics2D
 
         /// <summary>
         /// Returns true only when a file was chosen and loaded. The previous image is disposed
-        /// before loading, so a failed load leaves the old image disposed but still assigned.
+        /// before loading, so a failed load leaves no image assigned.
         /// </summary>
         public bool GetFileName()
         {
@@ -46,6 +46,7 @@ namespace Brivelin.PlugIns.Graphics2D
                 if (ImageProps.FillProps.Image != null)
                 {
                     ImageProps.FillProps.Image.Dispose();
+                    ImageProps.FillProps.Image = null;
                 }
                 try
                 {
