@@ -185,10 +185,10 @@ namespace Brivelin.PlugIns.Graphics2D.Objects
 
 					while (el < SeperationPoints.Count)
 					{
-						PlumbAngle cur = SeperationPoints[j2] as PlumbAngle;
+						PlumbAngle cur = unique[j2] as PlumbAngle;
 						PlumbAngle check = SeperationPoints[el] as PlumbAngle;
 
-						if (check.lambdaPrime > (cur.lambdaPrime - epsilon))
+						if (check.lambdaPrime > (cur.lambdaPrime + epsilon))
 						{
 							unique.Add(check);
 							j2++;
@@ -306,7 +306,7 @@ namespace Brivelin.PlugIns.Graphics2D.Objects
 							RayXYZ line = new RayXYZ(true, newLine.P1, newLine.P2);
 
 							// We may add some info to this line, extending it with two demi-lines, whose endless setting can be recovered:
-							if (!newLine.Endless)
+							if (newLine.Endless)
 							{
 								Vector3 normalized = Vector3.Normalize(line.Dir);
 
