@@ -39,7 +39,14 @@ namespace Brivelin.PlugIns.Graphics2D.Objects
 
 		public void CopyValuesFrom(PlumbAngle src)
 		{
-			lineSeperatingChecked.CopyValuesFrom(src.lineSeperatingChecked);
+			if (src.lineSeperatingChecked == null)
+				lineSeperatingChecked = null;
+			else
+			{
+				if (lineSeperatingChecked == null)
+					lineSeperatingChecked = new RayXYZ();
+				lineSeperatingChecked.CopyValuesFrom(src.lineSeperatingChecked);
+			}
 			lambdaPrime = src.lambdaPrime;
 			point.CopyValuesFrom(src.point);
 		}
