@@ -46,8 +46,8 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
 
                 if (cursor == null)
                 {
-                    
-                    ((CursorLineSelect)cursor).cursorFlags = 
+                    Cursor = new CursorLineSelect(this);
+                    ((CursorLineSelect)Cursor).cursorFlags = 
                                 CursorLineSelectFlags.line |
                                 CursorLineSelectFlags.plane;
                 }
@@ -106,7 +106,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tools
                                     // The hit must lie strictly past the start point (the 1e-5
                                     // margin drops hits at the start point itself) and before the
                                     // end point, so only hits inside the line count.
-                                    if ((l > 1e-5) & (l < rxyz.Dir.Length))
+                                    if ((l > 1e-5) & (l < (bl.EndPoint - bl.StartPoint).Length / rxyz.Dir.Length))
                                     {
                                         // Being on the plane is not enough: the hit must also lie
                                         // within the drawn segment, so lines that only meet its
