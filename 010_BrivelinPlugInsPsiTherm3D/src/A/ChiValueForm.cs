@@ -11,7 +11,7 @@ namespace A {
 
     /// <summary>
     /// Three-page wizard form. The page position lives in pageIndex, not in the tab control; tab
-    /// clicks do not change it, since both tab event handlers are empty.
+    /// clicks update the page being left and then set pageIndex to the selected tab.
     /// </summary>
     class ChiValueForm : Form, ALL {
 
@@ -68,9 +68,16 @@ namespace A {
         }
 
         void ultraTabControl1_SelectedTabChanged(object sender, SelectedTabChangedEventArgs e) {
+            if (e.Tab != null) {
+                pageIndex = e.Tab.Index;
+                ultraButton3.Visible = pageIndex != 2;
+                ultraButton4.Visible = pageIndex != 0;
+            }
         }
 
         void ultraTabControl1_SelectedTabChanging(object sender, SelectedTabChangingEventArgs e) {
+            if (ultraTabControl1.SelectedTab != null && ultraTabControl1.SelectedTab.Index == pageIndex)
+                UpdatePageData();
         }
 
         /// <summary>
