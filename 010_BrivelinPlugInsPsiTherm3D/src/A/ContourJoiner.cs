@@ -129,13 +129,16 @@ namespace A
 								else if(_p1.GetDistanceTo(p0) < Tolerance)
 								{
 									Brivelin.CyMath.Geo2D.Poly2 poly2Temp = new Brivelin.CyMath.Geo2D.Poly2();
+									for(int j = 0; j < poly2.Points.Count; j++)
+									{
+										this.AddPoint(poly2Temp, poly2.Points[j]);
+									}
 									for(int j = 1; j < poly_iter.Points.Count; j++)
 									{
 										this.AddPoint(poly2Temp, poly_iter.Points[j]);
 									}
-									// This branch and the next build only the piece's own points,
-									// so TakeIfLonger takes them only when they outnumber the
-									// whole chain.
+									// This branch and the next put the chain's points first and
+									// then append the piece's points after the shared end point.
 									ContourJoiner.TakeIfLonger(ref poly2, temp, ref _p0, ref _p1, poly_iter, poly2Temp);
 								}
 								else if(_p1.GetDistanceTo(p1) < Tolerance)
@@ -143,6 +146,10 @@ namespace A
 									Brivelin.CyMath.Geo2D.Poly2 poly2Temp = new Brivelin.CyMath.Geo2D.Poly2();
 									// Reversed, without the last point, which equals the chain's
 									// end; the matching end of the piece is then the new end.
+									for(int j = 0; j < poly2.Points.Count; j++)
+									{
+										this.AddPoint(poly2Temp, poly2.Points[j]);
+									}
 									for(int j = poly_iter.Points.Count - 2; j >= 0; j--)
 									{
 										this.AddPoint(poly2Temp, poly_iter.Points[j]);
