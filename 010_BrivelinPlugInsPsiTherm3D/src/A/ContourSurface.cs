@@ -205,9 +205,10 @@ namespace A
 			// given.
 			if (_polygon.Contours [0].Points [0] == _polygon.Contours [0].Points [1]) {
 				_polygon.Contours [0].Points [1] = point;
+				return;
 			}
-			// This check sees slot 1 as it stands after the step above, so the second call, which
-			// writes slot 1, also writes slot 2 with the same point.
+			// This check runs only once slot 1 holds the second distinct point, so slot 2 is
+			// written by the third call.
 			if (_polygon.Contours [0].Points [0] == _polygon.Contours [0].Points [2]) {
 				_polygon.Contours [0].Points [2] = point;			
 			} else {
