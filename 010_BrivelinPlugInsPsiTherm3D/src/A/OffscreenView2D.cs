@@ -221,6 +221,7 @@ namespace A
         }
         catch
         {
+          throw;
         }
       }
     }
@@ -266,6 +267,7 @@ namespace A
         }
         catch
         {
+          throw;
         }
       }
     }
