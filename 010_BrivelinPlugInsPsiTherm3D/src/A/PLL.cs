@@ -538,6 +538,28 @@ namespace A
                         }
                         else
                         {
+                            // When boundFaces is false, all children are replaced by the
+                            // shrunk-face node, and the marker lines below are drawn into that
+                            // node.
+                            if (!boundFaces)
+                            {
+                                ISceneNode node5 = PLL.L(superElement3D2, element.VisualizationMaterials);
+
+                                if (node5 != null)
+                                {
+                                    sceneNode.RemoveChildren();
+                                    sceneNode.AddChild(node5);
+                                    node3 = node5;
+                                }
+                            }
+                            else
+                            {
+                                foreach (MacroBaseEle current7 in superElement3D2.MeshMacroEleList)
+                                {
+                                    current7.GetColorLinesOfBoundFaces(boundFaces, node3, color5);
+                                }
+                            }
+
                             List<MeshSuperElement> list2 = superElement3D2.MeshRefList;
 
                             if (list2 != null)
@@ -645,26 +667,6 @@ namespace A
                                 }
                             }
 
-                            // When boundFaces is false, all children are replaced by the
-                            // shrunk-face node. The marker lines drawn into node3 just before
-                            // belong to a child that is removed here.
-                            if (!boundFaces)
-                            {
-                                ISceneNode node5 = PLL.L(superElement3D2, element.VisualizationMaterials);
-
-                                if (node5 != null)
-                                {
-                                    sceneNode.RemoveChildren();
-                                    sceneNode.AddChild(node5);
-                                }
-                            }
-                            else
-                            {
-                                foreach (MacroBaseEle current7 in superElement3D2.MeshMacroEleList)
-                                {
-                                    current7.GetColorLinesOfBoundFaces(boundFaces, node3, color5);
-                                }
-                            }
                         }
                     }
                     return true;
