@@ -14,6 +14,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
 		/// </summary>
 		bool m_InDialogDataCatching = false;
 		string m_sPageCaption = "";
+		HLL m_LoadedHll = null;
 
 		#region Desinger items
 
@@ -51,11 +52,12 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
 
 			if (hll != null)
 			{
-				// Only load from the calculation when it holds more entries than the table, so
-				// later layout passes keep rows the user is editing.
-				if (hll.PsiValues.Count > chiPsiValueTableCtrl1.PsiList.Count)
+				// Only load from the calculation once per calculation, so later layout passes
+				// keep rows the user is editing or has deleted.
+				if (hll != m_LoadedHll)
 				{
 					chiPsiValueTableCtrl1.PsiList.CopyValuesFrom(hll.PsiValues);
+					m_LoadedHll = hll;
 				}
 
 				chiPsiValueTableCtrl1.UpdateContent();
