@@ -14,6 +14,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
 		/// </summary>
 		bool m_InDialogDataCatching = false;
 		string m_sPageCaption = "";
+		HLL m_CopiedFromHLL = null;
 
 		#region Desinger items
 
@@ -50,11 +51,11 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
 
 			if (hll != null)
 			{
-				// Entries are copied in only when the calculation has more of them than the table,
-				// e.g. when the table is still empty.
-				if (hll.UValues.Count > chiUValueTableCtrl1.UList.Count)
+				// Entries are copied in only once per calculation, e.g. when the table is still empty.
+				if (!Object.ReferenceEquals(hll, m_CopiedFromHLL))
 				{
 					chiUValueTableCtrl1.UList.CopyValuesFrom(hll.UValues);
+					m_CopiedFromHLL = hll;
 				}
 
 				chiUValueTableCtrl1.UpdateContent();
