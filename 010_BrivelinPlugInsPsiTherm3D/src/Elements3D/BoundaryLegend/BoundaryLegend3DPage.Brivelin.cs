@@ -78,6 +78,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.BoundaryLegend
             }
             catch (Exception ex)
             {
+                updatingDialogData = false;
                 Logging.Log(this, ex.StackTrace, LoggingType.LogException);
                 return UpdateDialogDataResult.NoChange;
             }
