@@ -684,7 +684,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
                 Boundary4108Entry entry = props.Data;
                 // The tooltip appends psi temperature and resistance, the unit text, then f
                 // temperature and resistance; a null AreaProps falls back to the base tooltip.
-                strRetVal += string.Format("sfBoundaryTT", new object[] { entry.psiTemp, entry.psiRs, divStr[0], entry.fTemp, entry.fRs});
+                strRetVal += string.Format(ResourceHelper.GetString("sfBoundaryTT"), new object[] { entry.psiTemp, entry.psiRs, divStr[0], entry.fTemp, entry.fRs});
 				return strRetVal;
 			}
 			catch (Exception ex)
