@@ -155,13 +155,14 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 				}
 				// Uses tableIndex rather than num: when the boundary matched a table entry by
 				// value, its type is still taken from the entry stored at tableIndex, and a
-				// tableIndex outside tableList throws here; the empty catch then leaves the panel
-				// unfilled.
+				// tableIndex outside tableList throws here; the catch then logs it and leaves the
+				// panel unfilled.
 				this.boundData.type = this.tableList[this.boundData.tableIndex].type;
 				this.BOUND_UpdateDialogData(false);
 			}
-			catch
+			catch (Exception ex)
 			{
+				Logging.Log(this, ex.StackTrace, LoggingType.Critical);
 			}
 		}
 
@@ -253,6 +254,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 			catch (Exception ex)
 			{
 				Logging.Log(this, ex.StackTrace, LoggingType.Critical);
+				this.bFilling = false;
 				returnValue = UpdateDialogDataResult.Failure;
 			}
 			return returnValue;
