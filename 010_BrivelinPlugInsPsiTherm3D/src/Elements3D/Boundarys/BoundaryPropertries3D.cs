@@ -191,7 +191,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
             info.AddValue("B-P-TestID", data.id);
 
 
-            info.AddValue("B-S-Boundary", data.type);
+            info.AddValue("B-S-Boundary", data2.type);
             info.AddValue("B-S-Name_Boundry", data2.name);
             info.AddValue("B-S-Layer_Name", data2.name2);
             info.AddValue("B-S-Temperatur", data2.psiTemp);
@@ -206,7 +206,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 
 
 
-            info.AddValue("B-B-Boundary", data.type);
+            info.AddValue("B-B-Boundary", data3.type);
             info.AddValue("B-B-Name_Boundry", data3.name);
             info.AddValue("B-B-Layer_Name", data3.name2);
             info.AddValue("B-B-Temperatur", data3.psiTemp);
