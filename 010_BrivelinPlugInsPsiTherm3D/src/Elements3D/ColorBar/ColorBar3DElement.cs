@@ -313,7 +313,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
             double tstart = plout.maxT;
             tempStep = tempDist / heightSteps;
 
-            string TempString = "K [R]";
+            string TempString = "{0} K [R]";
             double endT = YL(visu, pr, tempStep, heightSteps, tstart, TempString);
         }
 
