@@ -168,6 +168,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
 					plotMan.OnWcToDC +=new DraraLio.MeFemThermEvents.OnPlotWtoDcEventHandler(OnPlotWtoDC);
 
 					Pen pen = new Pen (Application.Settings.Selection.SelectionColor, 1);
+					pen.Dispose();
 				}
 				catch
 				{			
@@ -318,14 +319,13 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
 			float val = pld.maxT - (float)(0.5 * isoDist);
 			Vector2 pos = propsRef.pos;
 			double szX = propsRef.size.x;
-			// Every polygon starts at the top edge and reaches down i steps, so later bands
-			// overlap earlier ones. Only the lowest yYdelta strip of each band stays visible once
-			// the next band is drawn.
+			// Each polygon covers one step, from i-1 to i steps below the top edge, so the
+			// bands do not overlap.
 			for(int i=1; i<=noSteps; i++)
 			{
 				Poly2 poly = new Poly2 ();
-				int i00 = poly.Points.Add (new Vector2 (pos.x, pos.y));
-				int i11 = poly.Points.Add (new Vector2 (pos.x+szX, pos.y));
+				int i00 = poly.Points.Add (new Vector2 (pos.x, pos.y-yYdelta*(i-1)));
+				int i11 = poly.Points.Add (new Vector2 (pos.x+szX, pos.y-yYdelta*(i-1)));
 				int i20 = poly.Points.Add (new Vector2 (pos.x+szX, pos.y-yYdelta*i));
 				int i31 = poly.Points.Add (new Vector2 (pos.x, pos.y-yYdelta*i));
 				poly.Closed = true;
@@ -335,8 +335,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
 				Point [] pnts = new Point [poly.Points.Count];
 				for (int k=0; k<poly.Points.Count; k++)
 					pnts [k] = viewMap.ViewManCtoDC(poly.Points [k]);
-				SolidBrush brush = new SolidBrush (col);
-				graphics.FillPolygon(brush, pnts);
+				using (SolidBrush brush = new SolidBrush (col))
+					graphics.FillPolygon(brush, pnts);
 			}
 		}
 
