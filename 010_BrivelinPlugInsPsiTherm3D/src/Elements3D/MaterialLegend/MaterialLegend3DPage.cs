@@ -42,15 +42,16 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
           props.LambdaColWidth = this.lambdaColumnWidthEditor.Value;
           result = UpdateDialogDataResult.WRITE_BACK;
         }
-        // The flag stays set if an exception is thrown above, which blocks later updates.
+        // The flag is also cleared in the catch block if an exception is thrown above.
         this.updatingDialogData = false;
         return result;
       }
       catch (Exception e)
       {
+        this.updatingDialogData = false;
         Brivelin.PrilaZo.Logging.Log(this, e.StackTrace, Brivelin.PrilaZo.LoggingType.ERROR);
-        // Failures are logged and reported as up to date, so the dialog carries on.
-        return UpdateDialogDataResult.UP_TO_DATE;
+        // Failures are logged and reported as a problem to the caller.
+        return UpdateDialogDataResult.PROBLEM_OCCURRED;
       }
     }
     #region Disposal
