@@ -175,8 +175,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
                 MaterialLegend3DElement materialLegend3DElement = new MaterialLegend3DElement( document, L.Clone() as MaterialLegend3DProperties );
                 materialLegend3DElement.Transformation.Matrix.InitTranslated( offset.x, offset.y, offset.z );
 
-                // This line uses viewMap from the ViewMan2D cast without a null check.
-                viewMap.ViewVisibilities.SetBaseObjectTypeVisible( typeof( MaterialLegend3DElement ) );
+                // This line uses viewMap from the ViewMan2D cast only when the cast succeeded.
+                if( viewMap != null )
+                    viewMap.ViewVisibilities.SetBaseObjectTypeVisible( typeof( MaterialLegend3DElement ) );
 
                 if( prefersViewSpecific )
                     document.InsertExclusively( materialLegend3DElement, startViewMap, undoText );
@@ -234,6 +235,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
                     if( !superElement.SuperProps.IsHole )
                     {
                         MaterialItem item = null;
+                        var brush = superElement.SuperProps.FillProps.CreateBrush();
                         // Orthotropic elements use their own lambda values for the three axes;
                         // isotropic elements use the material's conductivity for all three.
                         if( superElement.SuperProps.IsOrthotropic )
@@ -242,7 +244,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
                                                      superElement.SuperProps.Lambda,
                                                      superElement.SuperProps.LambdaY,
                                                      superElement.SuperProps.LambdaZ,
-                                                     superElement.SuperProps.FillProps.CreateBrush() );
+                                                     brush );
                         }
                         else
                         {
@@ -250,7 +252,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
                                                      material.ThermalConductivity,
                                                      material.ThermalConductivity,
                                                      material.ThermalConductivity,
-                                                     superElement.SuperProps.FillProps.CreateBrush() );
+                                                     brush );
                         }
 
                         // add only materials with unique names
@@ -262,6 +264,12 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
 
 
                             materialList.Add( item );
+                        }
+                        else
+                        {
+                            System.IDisposable disposableBrush = brush as System.IDisposable;
+                            if( disposableBrush != null )
+                                disposableBrush.Dispose();
                         }
                     }
                     
