@@ -75,6 +75,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages
                 if (props == null)
                     return;
 
+                grd_data.Rows.Clear();
+                DisposeSymbolBitmaps();
+
                 if (props.BoundType == BoundaryType.inside ||
                     props.BoundType == BoundaryType.insideFree) // inside and insideFree
                 {
@@ -147,8 +150,10 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages
                 cbo_InputTable.SelectedIndex = props.TableIndex;
                 UpdateDialogData(false);
             }
-            catch
+            catch (Exception ex)
             {
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
+                UpdateDialogData(false);
             }
 
             // Reached even when the data is missing or an exception is swallowed, so the base page
@@ -215,10 +220,11 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages
                     return;
 
                 // create the never changing rows
-                NumberFormatInfo nf = Thread.CurrentThread.CurrentCulture.NumberFormat;
+                NumberFormatInfo nf =
+                    (NumberFormatInfo)Thread.CurrentThread.CurrentCulture.NumberFormat.Clone();
 
-                // The culture's NumberFormatInfo is changed in place when it is writable, which
-                // affects number formatting on the whole thread, not only this grid.
+                // Only a copy of the culture's NumberFormatInfo is changed, so number formatting
+                // on the rest of the thread stays as it is.
                 if (!nf.IsReadOnly)
                     nf.NumberDecimalDigits = 4;
 
@@ -451,8 +457,28 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages
                 {
                     components.Dispose();
                 }
+                DisposeSymbolBitmaps();
             }
             base.Dispose(disposing);
+        }
+
+        private void DisposeSymbolBitmaps()
+        {
+            if (_BitmapWall != null)
+            {
+                _BitmapWall.Dispose();
+                _BitmapWall = null;
+            }
+            if (_BitmapFloor != null)
+            {
+                _BitmapFloor.Dispose();
+                _BitmapFloor = null;
+            }
+            if (_BitmapCeiling != null)
+            {
+                _BitmapCeiling.Dispose();
+                _BitmapCeiling = null;
+            }
         }
 
         #endregion
