@@ -195,10 +195,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages {
 			}
 			catch (Exception ex)
 			{
-				// On failure the log gets only the stack trace and the caller receives Nothing
-				// rather than Error.
+				// On failure the log gets only the stack trace and the caller receives Error.
 				CyUtil.Logging.Log( this, ex.StackTrace, CyUtil.LoggingType.Fatal );		
-				return UpdateDialogDataResult.Nothing;
+				return UpdateDialogDataResult.Error;
 			}
 		}
 		
