@@ -66,6 +66,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages {
 				// On failure the log gets only the stack trace and the caller receives Nothing
 				// rather than Error.
 				CyUtil.Logging.Log( this, ex.StackTrace, CyUtil.LoggingType.Fatal );		
+				updatingDialogData = false;
 				return UpdateDialogDataResult.Nothing;
 			}
 		}
