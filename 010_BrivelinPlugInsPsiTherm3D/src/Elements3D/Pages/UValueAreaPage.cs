@@ -87,13 +87,14 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages
           this.labU.Text = CLL.L(48312);
         else
           this.ShowArea();
-        // Reset here rather than in a finally block, so an exception leaves the flag set until the
-        // next call reaches this line.
+        // Reset here and in the catch block rather than in a finally block, so a re-entrant call
+        // that returns early does not clear the flag of the outer call.
         this.updatingDialogData = false;
         return Answer;
       }
       catch (Exception ex)
       {
+        this.updatingDialogData = false;
         Logging.Log(this, ex.StackTrace, LoggingType.Exception);
         return UpdateDialogDataResult.Updated;
       }
@@ -158,6 +159,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages
         if (UAProps == null)
           return;
         UValueItem Item = DetailProps.UValueTable.GetItem(UAProps.TableIndex);
+        if (Item == null)
+          return;
         UValueDlg Dlg = new UValueDlg(Item);
         Dlg.Name = ResourceHelper.GetString(CLL.L(20704));
         if (Dlg.ShowDialog() == DialogResult.OK)
@@ -179,6 +182,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages
           return;
         UValueAreaProperties UAProps = base.Data as UValueAreaProperties;
         if (UAProps == null)
+          return;
+        if (cboMaterials.SelectedIndex < 0)
           return;
         if (MessageBox.Show(ResourceHelper.GetString(CLL.L(20546)), ResourceHelper.GetString(CLL.L(20577)), MessageBoxButtons.YesNo, MessageBoxIcon.Question) != DialogResult.Yes)
           return;
