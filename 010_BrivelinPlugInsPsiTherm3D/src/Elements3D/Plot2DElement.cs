@@ -210,7 +210,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
 		{
 			// DataVersion must be set before base.GetObjectData so that the base stores this
 			// value.
-			this.DataVersion = 5;
+			this.DataVersion = 6;
 			base.GetObjectData(info, context);
 			info.AddValue("DrawFEMElements", drawFEMElements);
 			info.AddValue("DrawFillColor", drawFillColor);
