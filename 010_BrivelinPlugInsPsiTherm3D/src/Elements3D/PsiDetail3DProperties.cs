@@ -903,6 +903,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
             toProperties.DrawLabels = fromProperties.DrawLabels;
             toProperties.DrawPrintBox = fromProperties.DrawPrintBox;
             toProperties.DrawHoleElements = fromProperties.DrawHoleElements;
+            toProperties.drawCollisionSolids = fromProperties.drawCollisionSolids;
             toProperties.calcCheckConvergence = fromProperties.calcCheckConvergence;
             toProperties.calcAdaptiveTopologyOptimization = fromProperties.calcAdaptiveTopologyOptimization;
             toProperties.calcLimitConvergence = fromProperties.calcLimitConvergence;
