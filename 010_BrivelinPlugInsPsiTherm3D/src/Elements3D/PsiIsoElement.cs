@@ -303,9 +303,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
         {
             try
             {
-                // Sets one decimal digit on the current thread culture's number format, but only
-                // when that format is writable.
-                NumberFormatInfo nfi = Thread.CurrentThread.CurrentCulture.NumberFormat;
+                // Sets one decimal digit on a copy of the current thread culture's number format,
+                // but only when that copy is writable.
+                NumberFormatInfo nfi = (NumberFormatInfo)Thread.CurrentThread.CurrentCulture.NumberFormat.Clone();
                 if (!nfi.IsReadOnly)
                 {
 
