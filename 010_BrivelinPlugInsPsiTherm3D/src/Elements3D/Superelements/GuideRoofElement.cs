@@ -214,7 +214,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
             {
                 // Failures are only logged, so a bad outline leaves the element empty and does not
                 // stop the document.
-                Logging.Log(this, ex.StackTrace, LoggingType.Error);
+                gridLines.Clear();
+                ClearSolidGeometry();
+                Logging.Log(this, ex.Message, ex, LoggingType.Error);
             }
         }
 
