@@ -27,6 +27,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
 
         public SuperSlabProperties(SuperSlabProperties source) : base(source)
         {
+            isDirectionVertical = source.isDirectionVertical;
         }
 
         public SuperSlabProperties(SuperSlabProperties source, NcNode ncNode) : base(source, ncNode)
