@@ -183,7 +183,7 @@ public class TemperatureLabel : BChildText
 			{
 			case VAlignment.Middle:
 				arrowPoint -= tUpVector * (0.5 * height); break;
-			case VAlignment.Bottom:
+			case VAlignment.Top:
 				arrowPoint -= tUpVector * height; break;
 			}
 
@@ -226,9 +226,8 @@ public class TemperatureLabel : BChildText
 	/// <param name="eventArgs">Event arguments that have to be passed</param>
 	protected override void OnParentChanged(BaseObjectEventArgs eventArgs)
 	{
-		// Calls the base parent-transformed handler, not the parent-changed handler, before
-		// refreshing the text for the new parent.
-		base.OnParentTransformed(eventArgs);
+		// Calls the base parent-changed handler before refreshing the text for the new parent.
+		base.OnParentChanged(eventArgs);
 		UpdateTextFromWorld();
 	}
 
