@@ -60,7 +60,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
             Poly3 poly3 = new Poly3();
             foreach (Vector3 vertex in Poly.Points)
             {
-                poly3.Points.Add(vertex);
+                poly3.Points.Add(new Vector3(vertex));
             }
 
             // The cursor point is only appended when it is more than 0.01 away from the last
