@@ -159,6 +159,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 			// Tracks whether view updates were disabled, so the finally block re-enables them only
 			// in that case.
 			bool dim = false;
+			GuideRoofElement roof = null;
+			bool inserted = false;
 			try
 			{
 				GuideRoofProperties roofProps = new GuideRoofProperties(roofPoly, RoofProps);
@@ -167,7 +169,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 
 				SetCustomRoofSections(roofProps);
 
-				GuideRoofElement roof = new GuideRoofElement(doc, roofProps);
+				roof = new GuideRoofElement(doc, roofProps);
 
 				if (roof != null)
 				{
@@ -177,6 +179,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 
 						roof.ConstructSolidGeometry();
 						doc.Insert(roof, foil, undoText);
+						inserted = true;
 						
 						PsiTherm3D.UpdatePsiTherm3DCtrlForm();
 					}
@@ -191,6 +194,11 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 			catch (Exception ex)
 			{
 				Logging.Log(null, ex.StackTrace, LoggingType.Debug);
+				if (roof != null && !inserted)
+				{
+					roof.Dispose();
+				}
+				MessageBox.Show(ex.Message);
 			}
 			finally
 			{
@@ -215,10 +223,14 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 				{
 					CreateAndInsertRoof(document, foil, undoText, groundPoly);
 				}
+				groundPoly = new Poly3();
+				cursorFaces.Clear();
 			}
 			else if (res == Tool.Result.EscapeAndRestart)
 			{
 				this.Poly.Points.Clear();
+				groundPoly = new Poly3();
+				cursorFaces.Clear();
 			}
 			return res;
 		}
