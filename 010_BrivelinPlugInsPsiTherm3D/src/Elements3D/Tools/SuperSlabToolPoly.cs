@@ -38,7 +38,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 			SuperElement3DProperties prop_0 = (SuperElement3DProperties)Brivelin.CyCore.Application.BaseProps.FindBaseProperties(typeof(SuperBarElement), 0, typeof(SuperElement3DProperties));
 			if (prop_0 == null)
 			{
-				prop_0 = new SuperElement3DProperties(typeof(SuperBarElement), 1);
+				prop_0 = new SuperElement3DProperties(typeof(SuperBarElement), 0);
 			}
 			// The order matters: OnAfterInsertToDocument reads DefaultProps[0] as the
 			// super-element properties.
