@@ -67,12 +67,14 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue
 			int i = 0;
 			while(i < this._foliaName.Items.Count && index < 0)
 			{
-				// The list holds strings added in InitializeComponent, so this cast gives null for
-				// them and they are never matched.
-				Infragistics.Win.ValueListItem item = this._foliaName.Items[i] as Infragistics.Win.ValueListItem;
-				if(null != item)
+				// The list holds strings added in InitializeComponent and any value list items
+				// added here; both are matched by their text.
+				object entry = this._foliaName.Items[i];
+				Infragistics.Win.ValueListItem item = entry as Infragistics.Win.ValueListItem;
+				string text = (null != item) ? item.DisplayText : entry as string;
+				if(null != text)
 				{
-					if(0 == String.Compare(name, item.DisplayText, true))
+					if(0 == String.Compare(name, text, true))
 					{
 						index = i;
 					}
