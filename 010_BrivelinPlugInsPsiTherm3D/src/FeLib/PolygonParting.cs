@@ -2,6 +2,7 @@ using Brivelin.CyMath.Collections;
 using Brivelin.PlugIns.PsiTherm3D.Mesh;
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
@@ -706,7 +707,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.FeLib
             int num = 0;
             do
             {
-                List<Solid> list3 = this.getLeftParents(gpvb);
+                List<Solid> list3 = this.getLeftParents(gpvb).Distinct().ToList();
                 if (list3.Count == this.m_polyPolys.Count)
                 {
                     return new List<PolygonParting>();
