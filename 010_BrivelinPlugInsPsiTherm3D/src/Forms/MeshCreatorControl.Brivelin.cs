@@ -63,6 +63,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         private void OnDoWork(object sender, DoWorkEventArgs e)
         {
             bool created = CreateMesh(e);
+            e.Result = created;
         }
 
         private void OnProgressChanged(object sender, ProgressChangedEventArgs e)
@@ -93,6 +94,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
                 MessageBox.Show(ResourceHelper.GetString("MeshCreationError") + " " + e.Error.Message);
             else if (e.Cancelled)
                 MessageBox.Show(ResourceHelper.GetString("MeshCreationCancelled"));
+            else if (e.Result is bool && !(bool)e.Result)
+                MessageBox.Show(ResourceHelper.GetString("MeshCreationError"));
             else
                 MessageBox.Show(ResourceHelper.GetString("MeshCreationFinished"));
 
