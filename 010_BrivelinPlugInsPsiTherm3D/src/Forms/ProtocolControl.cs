@@ -68,7 +68,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
       }
       else if (languageName.IndexOf("fr") >= 0)
       {
-        listLabel.Language = LlLanguage.Polish;
+        listLabel.Language = LlLanguage.French;
       }
       else
       {
@@ -250,7 +250,10 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         // Only the dialog's ContinueToPrint flag decides whether printing goes on. The
         // DialogResult is not checked.
         if (!dlg.ContinueToPrint)
+        {
+          dlg.Dispose();
           return;
+        }
 
         // The dialog choices are written back to the detail only after the user confirms, so
         // cancelling leaves the stored settings unchanged.
@@ -259,6 +262,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         detail.DetailProps.PrintWithCalcProtocol = dlg.PrintWithCalcProtocol;
         detail.DetailProps.PrintStartNumber = dlg.PrintStartNumber;
         detail.DetailProps.PrintPageUnitText = dlg.PrintPageUnitText;
+        dlg.Dispose();
 
         // Parameter holen
         List<PsiTherm3DItem> items = GetListLabelItems();
@@ -517,11 +521,11 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
             viewVis.SetBaseObjectTypeVisible(typeof(PsiNetElement));
             viewVis.SetBaseObjectTypeInvisible(typeof(PsiDetail3DElement));
             viewVis.SetBaseObjectTypeInvisible(typeof(PsiPrintBoxElement));
-            currentDetail.DetailProps.SetDrawingElementsModus(1);
             plot2DElement.Plot2DProps.DrawIsotherms = false;
             plot2DElement.Plot2DProps.DrawFillColor = true;
             plot2DElement.Plot2DProps.DrawFEMElements = true;
             plot2DElement.Plot2DProps.DrawFillTransparentFactor = 0.65;
+            currentDetail.DetailProps.SetDrawingElementsModus(1);
             break;
 
           case ProtocolCase.MaterialsAndBorderTypes:
@@ -532,9 +536,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
             viewVis.SetBaseObjectTypeVisible(typeof(TemperatureLabel));
             viewVis.SetBaseObjectTypeInvisible(typeof(PsiDetail3DElement));
             viewVis.SetBaseObjectTypeInvisible(typeof(PsiPrintBoxElement));
-            currentDetail.DetailProps.SetDrawingElementsModus(1);
             plot2DElement.Plot2DProps.DrawFillColor = true;
             plot2DElement.Plot2DProps.DrawFillTransparentFactor = 0.65;
+            currentDetail.DetailProps.SetDrawingElementsModus(1);
             break;
 
           case ProtocolCase.Isotherms:
