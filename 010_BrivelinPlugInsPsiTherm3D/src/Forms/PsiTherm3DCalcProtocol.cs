@@ -64,12 +64,15 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
 		{
 			try
 			{
-				// Exceptions from the calculation are caught here, so RunWorkerCompleted gets no
-				// Error from them.
+				// Exceptions from the calculation are passed on, so RunWorkerCompleted gets them
+				// as Error.
 				bool b = DoCalculation(e);
+				if (!b)
+					e.Cancel = true;
 			}
 			catch
 			{
+				throw;
 			}
 		}
 		/// <summary>
@@ -223,8 +226,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
 			{
 				MessageBox.Show(ResourceHelper.GetString("mog "));
 			}
-			ultraButtonBreakPsiCalc.Enabled = false;
-			ultraButtonContinueToCAD.Enabled = true;
+			bool bSucceeded = e.Error == null && !e.Cancelled;
+			ultraButtonBreakPsiCalc.Enabled = !bSucceeded;
+			ultraButtonContinueToCAD.Enabled = bSucceeded;
 		}
 
 		private void WriteResultsToOutlog(List<BoundaryFlowEntry3D> list)
@@ -237,8 +241,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
 				if (!nfi.IsReadOnly)
 					nfi.NumberDecimalDigits = 4;
 
-				string format = " s / {1} / Wärmestrom {2,10:E4} [W] / Fläche {3,10:E4} [m2] / T Medium {4,13:f3} [°C] / Rsi {5,10:f5} [m2K/W]";
-				string formatAdiabat = " s / {1} / Wärmestrom {2,10:E4} [W] / Fläche {3,10:E4} [m2]";
+				string format = " {0} / {1} / Wärmestrom {2,10:E4} [W] / Fläche {3,10:E4} [m2] / T Medium {4,13:f3} [°C] / Rsi {5,10:f5} [m2K/W]";
+				string formatAdiabat = " {0} / {1} / Wärmestrom {2,10:E4} [W] / Fläche {3,10:E4} [m2]";
 
 				ResWrLn("Wärmestromberechnung über die 2D-Randflächen:", "WaermestromDie2DRandfl");
 				ResWrLn("Sec  Typ   Wärmestrom       Fläche     T Medium    Rsi", "SecTypWaermestrom");
@@ -345,6 +349,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
 				}
 			}
 
+
+			if (mesh == null)
+				return false;
 
 			// generiere die Liste der WaermestroemeInPsi-Report
 			mesh.heatFlows.Clear();
