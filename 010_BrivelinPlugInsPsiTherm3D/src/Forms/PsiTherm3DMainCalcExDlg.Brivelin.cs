@@ -36,6 +36,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
         public PsiTherm3DMainCalcExDlg()
         {
             this.InitializeComponent();
+            this.UpdateEnabledStates();
         }
 
         public bool CalcSewElements
