@@ -159,7 +159,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
       base.OnLayout(e);
       // This runs on every layout pass, not just once. Setting the index fires SelectionChanged,
       // which can write the UI into the properties and raise drawing events.
-      this.uosRepresentationMode.SelectedIndex = 2;
+      if (this.uosRepresentationMode.SelectedIndex < 0)
+        this.uosRepresentationMode.SelectedIndex = 2;
       this.ultraExpandableGroupBoxPSI_V3D.Visible = false;
     }
     //******************************************************************************************
@@ -214,6 +215,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
     {
       //---------------
       PsiDetail3DProperties ps = this._GetPsiDetailProps();
+      if (ps == null)
+        return;
       // This handler does not check the skip flag. Reloading the controls writes the stored size
       // back, so the difference is zero and nothing happens. The tolerance of 1e-4 matches the
       // editor's four decimal places.
@@ -385,7 +388,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
           this.cbxQualityFEMColored.Checked = psPlot.DrawFillColor;
           // The stored factor is a fraction shown as a percent. For example, 0.35 shows as 35 and
           // is read back as 35 / 100.0 = 0.35. The trackbar allows only 10 to 100.
-          this.geExTransparency.Value = (int)(psPlot.DrawFillTransparentFactor * 100.0);
+          this.geExTransparency.Value = (int)Math.Round(psPlot.DrawFillTransparentFactor * 100.0);
           this.cbxDisplayIsotherms.Checked = psPlot.DrawIsotherms;
           this.geIsotherms.Value = psPlot.DrawIsoStepDistance;
           this.cbxDrawCoordinateSystem.Checked = psPlot.DrawLabels;
@@ -546,6 +549,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
       catch (Exception exc)
       {
         // Only the stack trace is logged, and the caller gets eNone.
+        m_SkipUpDateDialogData = false;
         Brivelin.PrilaZo.Logging.Log(this,
                     exc.StackTrace,
                     Brivelin.PrilaZo.LoggingType.eError);
