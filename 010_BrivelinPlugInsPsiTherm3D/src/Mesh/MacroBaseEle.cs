@@ -488,13 +488,16 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                         {
                             Poly3 triangle = new Poly3();
 
-                            pointMin.x = Math.Min(pointMin.x, mesh.coords[face.indexList[i1]].coord.x);
-                            pointMin.y = Math.Min(pointMin.y, mesh.coords[face.indexList[i1]].coord.y);
-                            pointMin.z = Math.Min(pointMin.z, mesh.coords[face.indexList[i1]].coord.z);
+                            foreach (int ni in new int[] { face.indexList[i1], face.indexList[i2], face.indexList[i3] })
+                            {
+                                pointMin.x = Math.Min(pointMin.x, mesh.coords[ni].coord.x);
+                                pointMin.y = Math.Min(pointMin.y, mesh.coords[ni].coord.y);
+                                pointMin.z = Math.Min(pointMin.z, mesh.coords[ni].coord.z);
 
-                            pointMax.x = Math.Max(pointMax.x, mesh.coords[face.indexList[i1]].coord.x);
-                            pointMax.y = Math.Max(pointMax.y, mesh.coords[face.indexList[i1]].coord.y);
-                            pointMax.z = Math.Max(pointMax.z, mesh.coords[face.indexList[i1]].coord.z);
+                                pointMax.x = Math.Max(pointMax.x, mesh.coords[ni].coord.x);
+                                pointMax.y = Math.Max(pointMax.y, mesh.coords[ni].coord.y);
+                                pointMax.z = Math.Max(pointMax.z, mesh.coords[ni].coord.z);
+                            }
 
                             // A triangle is kept only if all three sides are longer than 1e-5, so
                             // collapsed nodes produce no degenerate triangles.
@@ -928,10 +931,14 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                     else
                     {
                         tetra = new MacroTetraeder(meshEle.SuperEleRef, node1, node4, node2, outherIndex, false);
-                        rotvertice = new int[] { node1, node4, node3, node3 };
+                        rotvertice = new int[] { node1, node4, node3, node2 };
                     }
 
                     tetraList.Add(tetra);
+                }
+                if (rotvertice == null)
+                {
+                    return CutUpResult.Retry;
                 }
                 //Entferne den Knoten aus den Flächen
                 if (RemoveNodeFromFaces(faceList, outherIndex, mesh, graph.eq) != CutUpResult.Done)
@@ -1151,6 +1158,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             }
 
             //Keine Lösung gefunden...
+            cutUpList.AddRange(cUp);
+            faceListRest = new List<MacroSolidSurface>();
             return false;
         }
         private static void AddMacroSolid(MeshSuperElement meshEle, List<MacroSolidSurface> faceList, List<MacroBaseEle> cutUpList)
@@ -1571,7 +1580,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         {
             foreach (int i in nodes)
             {
-                if (plane.GetDistance(mesh.coords[i].coord) > tol)
+                if (plane.GetDistance(mesh.coords[i].coord) > -tol)
                 {
                     return false;
                 }
