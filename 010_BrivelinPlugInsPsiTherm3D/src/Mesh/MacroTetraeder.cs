@@ -83,7 +83,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                     new MacroSolidSurface(new int[3])};
             for (int i = 0; i < 4; i++)
             {
-                result[0].type = MacroSolidSurface.MacroSurfaceType.NotSelected;
+                result[i].type = MacroSolidSurface.MacroSurfaceType.NotSelected;
             }
             result[0].indexList[0] = nodes[0];
             result[0].indexList[1] = nodes[1];
@@ -371,7 +371,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                         {
                             for (int base1 = gap; base1 < count; base1++)
                             {
-                                for (int j = base1 - gap; j >= 0 && lambda[j] < lambda[j + gap]; j -= gap)
+                                for (int j = base1 - gap; j >= 0 && lambda[j] > lambda[j + gap]; j -= gap)
                                 {
                                     int k = j + gap;
                                     double d = lambda[j];
