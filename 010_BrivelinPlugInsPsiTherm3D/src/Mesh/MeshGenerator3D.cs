@@ -123,7 +123,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 								solid.Clear();
 							}
 							superEl.MeshFiniteMacroSolids.Clear();
-							superEl.MeshMacroEleList = null;
+							superEl.MeshFiniteMacroSolids = null;
 						}
 					}
 
@@ -634,7 +634,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 
 				markNeighbourNodes(theMesh, sele, newElements);
 
-				int count = newElements.Count - 1;
+				int count = newElements.Count;
 				paintMeshSuperElementsNames(MESH3DC.ResString[28756] + count.ToString() +
 					ResourceHelper.GetString(MESH3DC.ResString[22902]));
 				reportCalculateStatus();
@@ -684,7 +684,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 
 				markNeighbourNodes(theMesh, sele, newElements);
 
-				int count = newElements.Count - 1;
+				int count = newElements.Count;
 				paintMeshSuperElementsNames(MESH3DC.ResString[28756] + count.ToString() +
 					ResourceHelper.GetString(MESH3DC.ResString[22902]));
 				reportCalculateStatus();
@@ -1286,6 +1286,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 					}
 					catch
 					{
+						throw;
 					}
 					sw.Close();
 				}
@@ -1309,8 +1310,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 						wdlg.OverallValue = 1;
 
 						// i_rec counts elements across all super elements, while i_fileEle counts
-						// only super elements with a macro list; that second number is the 1-based
-						// reference readElements resolves against the conductivity list.
+						// every super element, as the conductivity file lists them; that second
+						// number is the 1-based reference readElements resolves against the
+						// conductivity list.
 						long i_rec = 1;
 						long i_fileEle = 1;
 
@@ -1331,8 +1333,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 								}
 
 								MeshSuperElement.ClearGCMemory();
-								i_fileEle++;
 							}
+							i_fileEle++;
 						}
 					}
 					catch
@@ -1600,6 +1602,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 				}
 				catch
 				{
+					throw;
 				}
 				sr.Close();
 			}
@@ -1733,6 +1736,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 				}
 				catch
 				{
+					throw;
 				}
 				sr.Close();
 			}
