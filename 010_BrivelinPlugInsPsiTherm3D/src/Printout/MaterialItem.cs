@@ -158,11 +158,14 @@ namespace Brivelin.PlugIns.PsiTherm3D.Printout
 
                         // draw DEMO string
                         graphics.DrawString(PictureMgr.DemoText, objectFont, Brushes.Gray, rectangle);
+                        objectFont.Dispose();
                     }
+                    graphics.Dispose();
                 }
                 else
                 {
                     // Image from resources
+                    returnBitmap.Dispose();
                     returnBitmap = new Bitmap(typeof(PsiTherm3D), CLL.L(25068));
                 }
 
