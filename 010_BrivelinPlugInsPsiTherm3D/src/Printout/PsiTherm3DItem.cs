@@ -340,7 +340,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Printout {
                 }
 
                 // Delete all pictures if exists
-                detail.ResultsPsiCalc.DeletePictures();
+                this.ResultsOfCalculation.DeletePictures();
 
                 // Boundary picture as always
                 if(views.Count > 0) {
@@ -349,8 +349,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Printout {
                     List<Elements3D.Boundarys.BoundaryTypesTemp> boundaryDefinitions = detail.GetBoundaryDefinitions();
 
                     // count of BC
-                    for(int i = 0; i < detail.ResultsPsiCalc.BoundaryListPsiValues.Count; i++) {
-                        Boundary3DItem boundary3D = detail.ResultsPsiCalc.BoundaryListPsiValues[i];
+                    for(int i = 0; i < this.ResultsOfCalculation.BoundaryListPsiValues.Count; i++) {
+                        Boundary3DItem boundary3D = this.ResultsOfCalculation.BoundaryListPsiValues[i];
 
                         // search for the BC test list. if exists a bc3D then create a boundary picture
                         Elements3D.Boundarys.BoundaryTypesTemp boundary3DElement = null;
