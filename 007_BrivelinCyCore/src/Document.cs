@@ -79,8 +79,8 @@ namespace Brivelin.CyCore
             this.DocumentName = ResourceHelper.GetString("Brivelin.CyCore.Document.UI.3") + docCount;
             this.versionHigh = 0;
             this.versionLow = 0;
-            // Every document subscribes to the static DocManager event and is not unsubscribed in
-            // Dispose, so the event keeps a disposed document reachable.
+            // Every document subscribes to the static DocManager event; Dispose unsubscribes it
+            // again.
             Application.DocManager.ActiveFoilChanged += new FoilEventHandler(this.OnActiveFoilChanged);
         }
 
@@ -116,6 +116,7 @@ namespace Brivelin.CyCore
                 {
                     if (disposing)
                     {
+                        Application.DocManager.ActiveFoilChanged -= new FoilEventHandler(this.OnActiveFoilChanged);
                         Brivelin.CyCore.Collections.IIBaseObjectEnumerator enumerator = this.docGroup.BaseObjectList.GetEnumerator();
                         try
                         {
@@ -659,9 +660,8 @@ namespace Brivelin.CyCore
                 {
                     (enumerator as System.IDisposable).Dispose();
                 }
-                // Every foil that held a source object closes one undo entry, but only one entry
-                // was opened above. With sources on more than one foil, entries the caller opened
-                // would also be closed here.
+                // The one undo entry opened above is closed once, after every foil that held a
+                // source object has been finalized.
                 for (int i = list.Count - 1; i >= 0; i--)
                 {
                     activeFoil = list[i] as BFoil;
@@ -669,9 +669,9 @@ namespace Brivelin.CyCore
                     {
                         activeFoil.Modified = true;
                         activeFoil.FinalizeTransform(transformedCopyBuffer, BaseObjectEventDescription.ObjectMirrored, null, activeFoil.Tag as FoilUpdateResult);
-                        this.docUndoManager.CloseEntry();
                     }
                 }
+                this.docUndoManager.CloseEntry();
                 CopyObjectsEventArgs eventArgs = new CopyObjectsEventArgs(transformedCopyBuffer);
                 enumerator = transformedCopyBuffer.GetEnumerator();
                 while (enumerator.MoveNext())
@@ -1326,12 +1326,16 @@ namespace Brivelin.CyCore
                         }
                         this.FireObjectsRemovedEvent(args2);
                     }
-                    catch
+                    catch (System.Exception exception)
                     {
+                        Brivelin.PrilaZo.Logging.Log(this, exception.Message, LoggingType.Error);
+                        this.FireObjectsRemovedEvent(eventArgs);
+                        this.docUndoManager.CloseEntry();
+                        throw;
                     }
                     // The DisableClipping Removing/Removed pair brackets the real delete. Its
                     // Removed event is raised even when the inner delete threw, because the catch
-                    // above swallows that exception.
+                    // above raises it before passing the exception on.
                     this.FireObjectsRemovedEvent(eventArgs);
                     this.docUndoManager.CloseEntry();
                 }
@@ -2158,7 +2162,7 @@ namespace Brivelin.CyCore
                 {
                     // This is the same bracketing as in DeleteSelectedObjects: a DisableClipping
                     // Inserting/Inserted pair surrounds the real re-insert. Exceptions at every
-                    // level are swallowed, so the outer Inserted event and the re-enabling of the
+                    // level are logged and swallowed, so the outer Inserted event and the re-enabling of the
                     // view managers always run.
                     InsertObjectsEventArgs eventArgs = new InsertObjectsEventArgs(this, objects, false, true, InsertObjectsEventArgs.InsertType.DisableClipping);
                     this.FireObjectsInsertingEvent(eventArgs);
@@ -2194,7 +2198,7 @@ namespace Brivelin.CyCore
                                             // FindBaseObjectByGuid searches the top level and one
                                             // level of groups. If no match is found, foil is null
                                             // and InsertBaseObject throws, which the catch below
-                                            // swallows.
+                                            // logs.
                                             foil = this.FindBaseObjectByGuid(objectToBeInserted.objectFoilGuid) as BFoil;
                                             this.InsertBaseObject(objectToBeInserted, foil);
                                         }
@@ -2218,19 +2222,22 @@ namespace Brivelin.CyCore
                                 }
                                 this.FireObjectsInsertedEvent(args2);
                             }
-                            catch
+                            catch (System.Exception exception)
                             {
+                                Brivelin.PrilaZo.Logging.Log(this, exception.Message, LoggingType.Error);
                             }
                         }
                     }
-                    catch
+                    catch (System.Exception exception2)
                     {
+                        Brivelin.PrilaZo.Logging.Log(this, exception2.Message, LoggingType.Error);
                     }
                     this.FireObjectsInsertedEvent(eventArgs);
                 }
             }
-            catch
+            catch (System.Exception exception3)
             {
+                Brivelin.PrilaZo.Logging.Log(this, exception3.Message, LoggingType.Error);
             }
             finally
             {
