@@ -32,11 +32,13 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
         {
             InitializeComponent();
 
-            // Initial values come from the tool's current translation. With the parameterless
-            // constructor Eingabe is null and this would throw.
-            this.f_DistX.Value = Eingabe.Translation.x;
-            this.f_DistY.Value = Eingabe.Translation.y;
-            this.f_DistZ.Value = Eingabe.Translation.z;
+            // Initial values come from the tool's current translation, when there is a tool.
+            if (Eingabe != null)
+            {
+                this.f_DistX.Value = Eingabe.Translation.x;
+                this.f_DistY.Value = Eingabe.Translation.y;
+                this.f_DistZ.Value = Eingabe.Translation.z;
+            }
           
             this.f_DistX.Enabled = !disableX;
             this.f_DistY.Enabled = !disableY;
