@@ -296,7 +296,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Text
 
 		protected override void OnParentChanged( BaseObjectEventArgs eventArgs )
 		{
-			base.OnParentTransformed( eventArgs );
+			base.OnParentChanged( eventArgs );
 			OwnTextLabelProps();
 		}
 
