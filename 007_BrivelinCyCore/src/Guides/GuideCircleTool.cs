@@ -67,8 +67,10 @@ namespace Brivelin.CyCore.Guides {
                     }
                 case CircleType.TwoPointsRectangle: {
                         var p = Points[0].MidPoint(Points[1]);
-                        var yr = Util.Abs(Points[1].y - Points[0].y) / 2.0;
-                        var xr = Util.Abs(Points[1].x - Points[0].x) / 2.0;
+                        var a0 = viewMan.WCtoViewManC(Points[0]);
+                        var a1 = viewMan.WCtoViewManC(Points[1]);
+                        var yr = Util.Abs(a1.y - a0.y) / 2.0;
+                        var xr = Util.Abs(a1.x - a0.x) / 2.0;
                         // The circle uses the smaller half side, so it fits inside the picked
                         // rectangle. For example, picks at (0,0) and (6,4) give center (3,2) and
                         // radius 2.
