@@ -259,8 +259,8 @@ namespace Brivelin.CyCore.Graphics2D {
 				// modify if settings differ
 				if ((!Util.NearZero(fillProps.Width) && !Util.NearEqual(oldWidth, fillProps.Width)) 
 					|| (!Util.NearZero(fillProps.Height) && !Util.NearEqual(oldHeight, fillProps.Height))) {
-					double scaleWidth = Util.NearZero(oldWidth) ? 1d : fillProps.Width / oldWidth;
-					double scaleHeight = Util.NearZero(oldHeight) ? 1d : fillProps.Height / oldHeight;
+					double scaleWidth = Util.NearZero(oldWidth) || Util.NearZero(fillProps.Width) ? 1d : fillProps.Width / oldWidth;
+					double scaleHeight = Util.NearZero(oldHeight) || Util.NearZero(fillProps.Height) ? 1d : fillProps.Height / oldHeight;
 
 					var view2d = this.objectFoil as BView2D;
 					if (view2d != null) {
@@ -271,8 +271,8 @@ namespace Brivelin.CyCore.Graphics2D {
 							var vm = view2d.View.ViewMap.ViewMan as ViewMan2D;
 							if (vm != null) {
 								var bb = poly.GetBBox();
-								double newScaleWidth  = fillProps.Width * Util.Abs(vm.ViewPlane.Normal.y) / bb.Width;
-								double newScaleDepth  = fillProps.Width * Util.Abs(vm.ViewPlane.Normal.x) / bb.Depth;
+								double newScaleWidth  = Util.NearZero(fillProps.Width) ? 1d : fillProps.Width * Util.Abs(vm.ViewPlane.Normal.y) / bb.Width;
+								double newScaleDepth  = Util.NearZero(fillProps.Width) ? 1d : fillProps.Width * Util.Abs(vm.ViewPlane.Normal.x) / bb.Depth;
 
 								poly.Scale(newScaleWidth, newScaleDepth, scaleHeight);
 							}
