@@ -153,6 +153,8 @@ namespace Brivelin.CyCore.Graphics3D
             // start a nested update.
             this.updatingDialogData = true;
             Brivelin.CyGUI.Base.UpdateDialogDataResult result;
+            try
+            {
             if (updateDialogData)
             {
                 // Index 1 is the second option item, the "use sun and moon" choice. Index 0 turns
@@ -234,7 +236,11 @@ namespace Brivelin.CyCore.Graphics3D
             // Runs while the guard is still set, so any events from enabling or disabling controls
             // are ignored.
             this.UpdateEnabledStates();
-            this.updatingDialogData = false;
+            }
+            finally
+            {
+                this.updatingDialogData = false;
+            }
             return result;
         }
 
