@@ -167,10 +167,9 @@ namespace Brivelin.CyCore.V2D
 
         public override V2DBoundingBox GetDrawingRect(ViewMan2D viewMan, ViewMap2D viewMap)
         {
-            V2DBoundingBox bounds = GetBoundingBox(viewMan, viewMap);
+            V2DBoundingBox bounds = new V2DBoundingBox(GetBoundingBox(viewMan, viewMap));
             // The pen width is added in drawing units divided by 1000. GetBoundingBox returns the
-            // stored box itself, so whether Inflate enlarges the stored bounds depends on
-            // V2DBoundingBox.
+            // stored box itself, so a copy is inflated and the stored bounds stay as they are.
             bounds.Inflate(this.lineProperties.Width / 1000.0);
             return bounds;
         }
