@@ -705,8 +705,8 @@ namespace Brivelin.CyCore.V2D
 			if (fillBrush != null)
 			{
 				using (fillBrush)
+				using (GraphicsPath gp = new GraphicsPath())
 				{
-					GraphicsPath gp = new GraphicsPath();
 					List<Point> p = new List<Point>();
 					AddEnclosedTexturePolygons(viewMap, gp, p);
 
@@ -761,8 +761,8 @@ namespace Brivelin.CyCore.V2D
 
 			Brush tb = CreateCutomHatchBrush(viewMap2d, graphics, out bitmapRect, out pposo);
 			using (tb)
+			using (GraphicsPath gp = new GraphicsPath())
 			{
-				GraphicsPath gp = new GraphicsPath();
 				List<Point> p = new List<Point>();
 				AddEnclosedTexturePolygons(viewMap2d, gp, p);
 
