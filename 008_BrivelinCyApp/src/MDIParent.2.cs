@@ -274,9 +274,10 @@ namespace Brivelin.CyApp
 		#region UpdateDocumentUi
 		public void UpdateDocumentUI()
 		{
+			bool beganUpdate = !this.MainToolbarsManager.IsUpdating;
 			try
 			{
-				if(!this.MainToolbarsManager.IsUpdating)
+				if(beganUpdate)
 					this.MainToolbarsManager.BeginUpdate();
 				DevDoc doc = Application.ActiveDocument;
 				// Update view point combo box
@@ -329,7 +330,7 @@ namespace Brivelin.CyApp
 			}
 			finally
 			{
-				if(this.MainToolbarsManager.IsUpdating)
+				if(beganUpdate)
 				{
 					this.MainToolbarsManager.EndUpdate();
 				}
@@ -531,9 +532,10 @@ namespace Brivelin.CyApp
 		public void CategoryAddTools(CategoryToolsData categoryToolData)
 		{
 			#region First category button tool
+			bool beganUpdate = !this.MainToolbarsManager.IsUpdating;
 			try
 			{
-				if(!this.MainToolbarsManager.IsUpdating)
+				if(beganUpdate)
 				{
 					this.MainToolbarsManager.BeginUpdate();
 				}
@@ -575,7 +577,7 @@ namespace Brivelin.CyApp
 			}
 			finally
 			{
-				if(this.MainToolbarsManager.IsUpdating)
+				if(beganUpdate)
 				{
 					this.MainToolbarsManager.EndUpdate();
 				}
@@ -586,9 +588,10 @@ namespace Brivelin.CyApp
 		{
 			if(toolImages == null || toolData == null)
 				return;
+			bool beganUpdate = !this.MainToolbarsManager.IsUpdating;
 			try
 			{
-				if(!this.MainToolbarsManager.IsUpdating)
+				if(beganUpdate)
 				{
 					this.MainToolbarsManager.BeginUpdate();
 				}
@@ -728,7 +731,7 @@ namespace Brivelin.CyApp
 				// ToolClick is turned back on here even though this method never turns it off.
 				this.MainToolbarsManager.EventManager.SetEnabled(ToolbarEventIds.ToolClick, true);
 
-				if(this.MainToolbarsManager.IsUpdating)
+				if(beganUpdate)
 				{
 					this.MainToolbarsManager.EndUpdate();
 				}

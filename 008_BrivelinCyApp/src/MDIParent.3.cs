@@ -674,9 +674,10 @@ namespace Brivelin.CyApp
             {
                 throw new BaseArgumentException(MyResources.GetString("MDIParent_ToolbarAddTool_toolDescriptorToolID_Exception"));
             }
+            bool beganUpdate = !MainToolbarsManager.IsUpdating;
             try
             {
-                if (!MainToolbarsManager.IsUpdating)
+                if (beganUpdate)
                 {
                     MainToolbarsManager.BeginUpdate();
                 }
@@ -732,7 +733,7 @@ namespace Brivelin.CyApp
             finally
             {
 
-                if (MainToolbarsManager.IsUpdating)
+                if (beganUpdate)
                 {
                     MainToolbarsManager.EndUpdate();
                 }

@@ -66,12 +66,12 @@ namespace Brivelin.CyApp
 				throw new BaseArgumentException(Str.Res(8166));
 			}
 
+			bool beganUpdate = !this.MainToolbarsManager.IsUpdating;
 			try
 			{
-				// BeginUpdate is only called when no update is already running, yet the finally
-				// block ends any running update. A batch update that was started by the caller is
-				// therefore closed here as well.
-				if (!this.MainToolbarsManager.IsUpdating)
+				// BeginUpdate is only called when no update is already running, and the finally
+				// block ends only the update begun here, so a caller's batch update stays open.
+				if (beganUpdate)
 				{
 					this.MainToolbarsManager.BeginUpdate();
 				}
@@ -142,7 +142,7 @@ namespace Brivelin.CyApp
 				// This runs on every exit path, including the early return for an unknown toolbar
 				// and the return in the catch block, so the toolbars manager is never left in the
 				// updating state by this method.
-				if (this.MainToolbarsManager.IsUpdating)
+				if (beganUpdate)
 				{
 					this.MainToolbarsManager.EndUpdate();
 				}
@@ -163,9 +163,10 @@ namespace Brivelin.CyApp
 				throw new BaseArgumentException(Str.Res(8166));
 			}
 
+			bool beganUpdate = !this.MainToolbarsManager.IsUpdating;
 			try
 			{
-				if (!this.MainToolbarsManager.IsUpdating)
+				if (beganUpdate)
 				{
 					this.MainToolbarsManager.BeginUpdate();
 				}
@@ -208,7 +209,7 @@ namespace Brivelin.CyApp
 			}
 			finally
 			{
-				if (this.MainToolbarsManager.IsUpdating)
+				if (beganUpdate)
 				{
 					this.MainToolbarsManager.EndUpdate();
 				}
