@@ -341,8 +341,10 @@ namespace Brivelin.CyApp
       if (mea.Button == MouseButtons.Right)
       {
         // A fresh menu is made per right click; the view map fills it, and an empty menu is not
-        // shown.
-        ContextMenu cm = new System.Windows.Forms.ContextMenu();
+        // shown. The previous one is released first.
+        if (this.contextMenu != null)
+          this.contextMenu.Dispose();
+        ContextMenu cm = this.contextMenu = new System.Windows.Forms.ContextMenu();
         if (this.viewMap != null)
           this.viewMap.OnMouseUp(sender, mea, cm);
 
@@ -432,12 +434,17 @@ namespace Brivelin.CyApp
     // timer for the cursor idle duration to show the tooltip.
     private Timer ttTimer;
 
+    // the context menu of the last right click.
+    private ContextMenu contextMenu;
+
     protected override void Dispose(bool disposing)
     {
       if (disposing && this.components != null)
       {
         this.components.Dispose();
       }
+      if (disposing && this.contextMenu != null)
+        this.contextMenu.Dispose();
       base.Dispose(disposing);
     }
 
