@@ -159,9 +159,9 @@ namespace Brivelin.PlugIns.Graphics2D
 				return;
 
 			Graphics graphics = pe.Graphics;
-			// All shapes are drawn relative to the visible clip area so the preview scales with
+			// All shapes are drawn relative to the panel's client area so the preview scales with
 			// the panel.
-			RectangleF clientRect = graphics.VisibleClipBounds;
+			RectangleF clientRect = drawingPreview.ClientRectangle;
 			Brush brush = null;
 
 			// An invisible fill style still gets a brush built for the client rectangle, so the
