@@ -167,6 +167,42 @@ namespace Brivelin.CyApp.Tests
             Assert.True(Application.DocManager.CloseDocument(null, doc));
         }
 
+        /// <summary>The undo and redo lists open with their first entry chosen: a click on the list undoes or
+        /// redoes that one step, not one more.</summary>
+        [Fact]
+        public void TheUndoAndRedoListsStepOncePerChosenEntry()
+        {
+            IView view;
+            Document doc = NewDocument(out view);
+            BaseLine a = Line(doc, view, 0), b = Line(doc, view, 10);
+            var click = new System.Windows.Forms.MouseEventArgs(System.Windows.Forms.MouseButtons.Left, 1, 0, 0, 0);
+
+            AppFixture.Call(app.Main, "OnTabGroupActivate", null, EventArgs.Empty);
+            AppFixture.Call(app.Main, "OnMouseDown", null, click);
+            Assert.Null(doc.FindBaseObjectByGuid(b.ObjectGuid));
+            Assert.NotNull(doc.FindBaseObjectByGuid(a.ObjectGuid));
+
+            app.Click(AppFixture.Key(6278));
+            AppFixture.Call(app.Main, "WaveWindowList_ValueChanged", null, EventArgs.Empty);
+            AppFixture.Call(app.Main, "WaveWindowList_MouseUp", null, click);
+            Assert.NotNull(doc.FindBaseObjectByGuid(a.ObjectGuid));
+            Assert.Null(doc.FindBaseObjectByGuid(b.ObjectGuid));
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
+        }
+
+        [Fact]
+        public void AssignPropertiesWithNothingSelectedDoesNothing()
+        {
+            IView view;
+            Document doc = NewDocument(out view);
+            Line(doc, view, 0);
+            app.Boxes.Texts.Clear();
+
+            app.Click(AppFixture.Key(7355));
+            Assert.Empty(app.Boxes.Texts);
+            Assert.True(Application.DocManager.CloseDocument(null, doc));
+        }
+
         [Fact]
         public void MirrorIsNoMoveForAHandlerThatTakesMoves()
         {
