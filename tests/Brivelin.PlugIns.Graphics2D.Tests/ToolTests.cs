@@ -223,6 +223,56 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             Assert.Equal(new[] { 1.0, 4.0 }, pieces.Select(l => l.EndPoint.x).OrderBy(x => x).ToArray());
         }
 
+        /// <summary>Two lines picked next that cross the first one at the same point cut it there once: two pieces, no
+        /// piece of no length.</summary>
+        [Fact]
+        public void TheWindArrowCutsOnceWhereTwoLinesCrossAtOnePoint()
+        {
+            Document doc = NewDocument();
+            Feed(doc, new LineTool(doc, doc.Views[0].ActiveFoil, "Line", null, Tool.ExclusiveMode.Exclusive), new Vector3(0, 0, 0), new Vector3(4, 0, 0));
+            Feed(doc, new LineTool(doc, doc.Views[0].ActiveFoil, "Line", null, Tool.ExclusiveMode.Exclusive), new Vector3(1, -1, 0), new Vector3(1, 1, 0));
+            Feed(doc, new LineTool(doc, doc.Views[0].ActiveFoil, "Line", null, Tool.ExclusiveMode.Exclusive), new Vector3(0, -1, 0), new Vector3(2, 1, 0));
+            BaseLine[] lines = ObjectsOf<BaseLine>(doc);
+            BaseLine cut = lines.Single(l => l.EndPoint.x == 4.0);
+            typeof(Graphics2D).GetMethod("AddLineElementToolMenuClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(new Graphics2D(), new object[] { doc.Views[0], System.Guid.Empty });
+
+            Tools.ToolLineSelect pick = (Tools.ToolLineSelect)doc.ToolStack.Peek();
+            pick.selectedObj.Add(cut);
+            pick.Menu_LineSelectionEnd(null, System.EventArgs.Empty);
+            Tools.ToolLineSelectTargetObjs target = Assert.IsType<Tools.ToolLineSelectTargetObjs>(doc.ToolStack.Peek());
+            foreach (BaseLine crossing in lines.Where(l => l != cut))
+                target.selectedObj.Add(crossing);
+            target.Menu_LineSelectionEnd(null, System.EventArgs.Empty);
+
+            BaseLine[] pieces = doc.DocumentGroup.BaseObjectList.Cast<BFoil>().Concat(doc.Views.Cast<IView>().Select(v => (BFoil)v.ViewMap.ViewFoil))
+                .SelectMany(f => f.BaseObjectList.Cast<object>()).OfType<BaseLine>().Where(l => l.StartPoint.y == 0 && l.EndPoint.y == 0).Distinct().ToArray();
+            Assert.Equal(new[] { 0.0, 1.0 }, pieces.Select(l => l.StartPoint.x).OrderBy(x => x).ToArray());
+            Assert.Equal(new[] { 1.0, 4.0 }, pieces.Select(l => l.EndPoint.x).OrderBy(x => x).ToArray());
+        }
+
+        /// <summary>Picking by a line drawn across: a line shorter than a unit that it crosses is picked, a line whose
+        /// extension it crosses is not.</summary>
+        [Fact]
+        public void PickingAcrossTakesTheLinesCrossedAndNotTheirExtensions()
+        {
+            IView view = GraphicsView();
+            Document doc = view.Document;
+            Feed(doc, new LineTool(doc, view.ActiveFoil, "Line", null, Tool.ExclusiveMode.Exclusive), new Vector3(0, 0, 0), new Vector3(0.5, 0, 0));
+            Feed(doc, new LineTool(doc, view.ActiveFoil, "Line", null, Tool.ExclusiveMode.Exclusive), new Vector3(-4, 1, 0), new Vector3(-1, 1, 0));
+            BaseLine[] lines = view.ActiveFoil.BaseObjectList.Cast<object>().OfType<BaseLine>().ToArray();
+            Tools.ToolLineSelect pick = new Tools.ToolLineSelect(doc, view.ActiveFoil, "Pick", null, null);
+            doc.ToolStack.Push(pick, true);
+
+            pick.Menu_LineSelectionOverLine(null, System.EventArgs.Empty);
+            Tool across = doc.ToolStack.Peek();
+            Give(doc, new Vector3(0.25, -1, 0));
+            across.CurrentTransferPoint = new Vector3(0.25, 2, 0);
+            doc.ToolStack.Pop(across.TransferPoint());
+            Assert.Same(pick, doc.ToolStack.Peek());
+            Assert.Equal(new[] { lines.Single(l => l.EndPoint.x == 0.5) }, pick.selectedObj.Cast<BaseLine>().ToArray());
+            doc.ToolStack.AbortAllTools();
+        }
+
         /// <summary>The program's 2D graphics view (009's project start) with 009's tools and properties registered as the
         /// plug-in registers them, their defaults read from the user configuration the program ships.</summary>
         private static IView GraphicsView()
