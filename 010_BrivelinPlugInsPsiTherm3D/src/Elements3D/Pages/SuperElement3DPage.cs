@@ -195,6 +195,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages {
 			}
 			catch (Exception ex)
 			{
+				updatingDialogData = false;
 				// On failure the log gets only the stack trace and the caller receives Error.
 				CyUtil.Logging.Log( this, ex.StackTrace, CyUtil.LoggingType.Fatal );		
 				return UpdateDialogDataResult.Error;

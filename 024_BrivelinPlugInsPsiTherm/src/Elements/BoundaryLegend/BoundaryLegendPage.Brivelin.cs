@@ -58,6 +58,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
             }
             catch (Exception eX)
             {
+                this.updatingDialogData = false;
                 Brivelin.PrilaZo.Logging.Log(this, eX.StackTrace, Brivelin.PrilaZo.LoggingType.Error);
                 return CyGUI.Base.UpdateDialogDataResult.FAILURE;
             }

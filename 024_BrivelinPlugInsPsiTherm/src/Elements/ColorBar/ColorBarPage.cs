@@ -99,13 +99,13 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
 					result = UpdateDialogDataResult.Finished;  
 				}
 
-				// If an assignment above throws, this reset is skipped and the flag stays set, so
-				// later calls return Ignored.
+				// If an assignment above throws, the catch block resets the flag instead.
 				updatingDialogData = false;
 				return result;
 			}
 			catch (Exception e)
 			{
+				updatingDialogData = false;
 				// Any failure is logged with its stack trace and reported as Ignored instead of
 				// reaching the dialog.
 				Logging.Log(this, e.StackTrace, LoggingType.Error); return UpdateDialogDataResult.Ignored;

@@ -70,6 +70,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
             }
             catch (System.Exception ex)
             {
+                this.updatingDialogData = false;
                 Logging.Log(this, ex.StackTrace, LoggingType.Output);
                 return UpdateDialogDataResult.Ok;
             }

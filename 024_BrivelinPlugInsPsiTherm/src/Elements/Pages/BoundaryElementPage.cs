@@ -270,6 +270,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
             }
             catch (Exception ex)
             {
+                this.updatingDialogData = false;
                 Brivelin.PrilaZo.Logging.Log(this, ex.StackTrace, LoggingType.Error);
                 return UpdateDialogDataResult.None;
             }

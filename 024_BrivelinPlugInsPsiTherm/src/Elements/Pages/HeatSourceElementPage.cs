@@ -72,13 +72,14 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
                 }
 
                 this.editLambda.Enabled = false;
-                // The flag is reset only on the success path; after an exception it stays set and
-                // later calls return NothingDone.
+                // The flag is reset here on the success path and in the catch block after an
+                // exception.
                 updatingDialogData = false;
                 return updateResult;
             }
             catch (Exception exc)
             {
+                updatingDialogData = false;
                 Logging.Log(this, exc.StackTrace, LoggingType.Debug);
                 return UpdateDialogDataResult.NothingDone;
             }

@@ -138,14 +138,15 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
 					this.m_PsiThermMainCtrl.UpdateDialogData(updateDialogData);
 				}
 
-				// Reset at the end of both branches. An exception skips this line, so the flag
-				// stays as it was when the catch block returns.
+				// Reset at the end of both branches. An exception skips this line; the catch block
+				// resets the flag then.
 				this.updatingDialogData = false;
 
 				return updatedValues;
 			}
 			catch (Exception ex)
 			{
+				this.updatingDialogData = false;
 				// Only the stack trace is logged. Any failure is reported to the caller as None,
 				// meaning no changes.
 				Logging.Log(this, ex.StackTrace, LoggingType.Error);

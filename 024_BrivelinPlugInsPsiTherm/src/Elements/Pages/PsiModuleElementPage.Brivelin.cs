@@ -98,6 +98,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
 			}
 			catch (Exception ex)
 			{
+				updatingDialogData = false;
 				Logging.Log(this, ex.StackTrace, LoggingType.Error);
 				return UpdateDialogDataResult.DataNotUpdated;
 			}

@@ -264,8 +264,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
             }
             catch (Exception ex)
             {
-                // The flag is not reset on this path, so after an exception in the refresh branch
-                // every later call returns QUIT.
+                updatingDialogData = false;
                 Logging.Log(this, ex.StackTrace, LoggingType.DEBUG);
                 return UpdateDialogDataResult.QUIT;
             }        

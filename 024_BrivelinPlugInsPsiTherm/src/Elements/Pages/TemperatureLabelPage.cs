@@ -153,8 +153,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
             }
             catch (Exception ex)
             {
-                // If this happens during a refresh, updatingDialogData stays true and every later
-                // call returns QUIT.
+                updatingDialogData = false;
                 Logging.Log(this, ex.StackTrace, LoggingType.DEBUG);
                 return UpdateDialogDataResult.QUIT;
             }

@@ -282,7 +282,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
         UpdateDialogDataResult resul = UpdateDialogDataResult.Error;
 
         // The flag stays set while the controls are written so their change handlers return early.
-        // If an exception is thrown it stays true, because the catch path does not reset it.
+        // If an exception is thrown the catch path resets it.
         updatingDialogData = true;
 
         // The entry with Id 0 is the one whose factor the user types in. Fxlist.Find returns null
@@ -405,6 +405,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
       }
       catch ( Exception e )
       {
+        updatingDialogData = false;
         Logging.Log( this, e.StackTrace, LoggingType.Error );
         return UpdateDialogDataResult.Error;
       }
