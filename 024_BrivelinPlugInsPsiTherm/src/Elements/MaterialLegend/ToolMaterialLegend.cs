@@ -286,6 +286,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
                                 item.PictureMaterial = item.CreateMaterialPicture();
                                 materialList.Add(item);
                             }
+                            else
+                            {
+                                item.GetBrush().Dispose();
+                            }
                         }
                     }
                 }
