@@ -132,6 +132,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
 					plotManager.OnWcToDC += new DraraLio.MeFemThermEvents.OnPlotWtoDcEventHandler(plotManager_OnWcToDC);
 
 					Pen pen = new Pen(Application.Settings.Selection.SelectionColor, 1.0f);
+					pen.Dispose();
 
 				}
 				catch
@@ -244,14 +245,14 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
 			Vector2 pos = propsRef.pos;
 			double width = propsRef.size.x;
 
-			// Every polygon starts at pos and grows downward by drawStep per band. Later bands
-			// overdraw the earlier ones except for their lower slice, so the fill order matters.
+			// Each polygon covers one band, from colorCount-1 to colorCount steps below pos, so the
+			// bands do not overlap.
 			for (int colorCount = 1; colorCount <= steps; colorCount++)
 			{
 				Poly2 poly = new Poly2();
 
-				int i0 = poly.Points.Add(new Vector2(pos.x, pos.y));
-				int i1 = poly.Points.Add(new Vector2(pos.x + width, pos.y));
+				int i0 = poly.Points.Add(new Vector2(pos.x, pos.y - drawStep * (colorCount - 1)));
+				int i1 = poly.Points.Add(new Vector2(pos.x + width, pos.y - drawStep * (colorCount - 1)));
 				int i2 = poly.Points.Add(new Vector2(pos.x + width, pos.y - drawStep * colorCount));
 				int i3 = poly.Points.Add(new Vector2(pos.x, pos.y - drawStep * colorCount));
 				poly.Closed = true;
@@ -265,8 +266,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
 					graphicsPolyArray[i] = viewMap.ViewManCtoDC(poly.Points[i]);
 				}
 
-				SolidBrush brush = new System.Drawing.SolidBrush(color);
-				graphics.FillPolygon(brush, graphicsPolyArray);
+				using (SolidBrush brush = new System.Drawing.SolidBrush(color))
+					graphics.FillPolygon(brush, graphicsPolyArray);
 			}
 		} // end Draw()
 
