@@ -36,7 +36,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Tools
 			SuperElement3DProperties prop_0 = (SuperElement3DProperties)Brivelin.CyCore.Application.BaseProps.FindBaseProperties(typeof(SuperBarElement), 0, typeof(SuperElement3DProperties));
 			if (prop_0 == null)
 			{
-				prop_0 = new SuperElement3DProperties(typeof(SuperBarElement), 1);
+				prop_0 = new SuperElement3DProperties(typeof(SuperBarElement), 0);
 			}
 			int idx_0 = this.DefaultProps.Add(prop_0);
 			SlabNcBaseProperties prop_1 = Brivelin.CyCore.Application.BaseProps.FindBaseProperties(typeof(SuperSlabElement), 1, typeof(SuperSlabProperties)) as SlabNcBaseProperties;
