@@ -547,9 +547,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
             viewVis.SetBaseObjectTypeVisible(typeof(SuperSlabElement));
             viewVis.SetBaseObjectTypeVisible(typeof(PsiIsoElement));
             viewVis.SetBaseObjectTypeVisible(typeof(TemperatureLabel));
-            currentDetail.DetailProps.DrawSchematicRepresentation = true;
             plot2DElement.Plot2DProps.DrawIsotherms = true;
             plot2DElement.Plot2DProps.DrawFillColor = false;
+            currentDetail.DetailProps.DrawSchematicRepresentation = true;
             break;
 
           case ProtocolCase.TemperatureField:
