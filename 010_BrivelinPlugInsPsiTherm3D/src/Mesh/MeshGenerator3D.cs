@@ -1339,6 +1339,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 					}
 					catch
 					{
+						throw;
 					}
 					sw.Close();
 				}
@@ -1379,6 +1380,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 					}
 					catch
 					{
+						throw;
 					}
 					sw.Close();
 				}
@@ -1650,6 +1652,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 				}
 				catch
 				{
+					throw;
 				}
 				sr.Close();
 			}
