@@ -235,9 +235,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
 		{
 			try
 			{
-				// This changes the NumberFormat of the thread's current culture in place, when it
-				// is writable. The change stays in effect after this method returns.
-				NumberFormatInfo nfi = Thread.CurrentThread.CurrentCulture.NumberFormat;
+				// This changes a copy of the NumberFormat of the thread's current culture, so the
+				// culture itself stays as it is after this method returns.
+				NumberFormatInfo nfi = (NumberFormatInfo)Thread.CurrentThread.CurrentCulture.NumberFormat.Clone();
 				if (!nfi.IsReadOnly)
 					nfi.NumberDecimalDigits = 4;
 
@@ -284,7 +284,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
 		{
 			try
 			{
-				NumberFormatInfo nfi = Thread.CurrentThread.CurrentCulture.NumberFormat;
+				NumberFormatInfo nfi = (NumberFormatInfo)Thread.CurrentThread.CurrentCulture.NumberFormat.Clone();
 				if (!nfi.IsReadOnly)
 					nfi.NumberDecimalDigits = 4;
 
@@ -314,7 +314,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
 		{
 			try
 			{
-				NumberFormatInfo nfi = Thread.CurrentThread.CurrentCulture.NumberFormat;
+				NumberFormatInfo nfi = (NumberFormatInfo)Thread.CurrentThread.CurrentCulture.NumberFormat.Clone();
 				if (!nfi.IsReadOnly)
 					nfi.NumberDecimalDigits = 5;
 				Writeln(String.Format(ResourceHelper.GetString("Psi-Berechnung nach Basis Ti-Te {0} [W]"), value));
