@@ -1,5 +1,6 @@
 using System;
 using System.Linq;
+using System.Collections.Generic;
 using Brivelin.CyCore;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
@@ -13,6 +14,7 @@ using Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements;
 using Brivelin.PlugIns.PsiTherm3D.Elements3D.Text;
 using Brivelin.PlugIns.PsiTherm3D.Forms;
+using Brivelin.PlugIns.PsiTherm3D.Mesh;
 using Xunit;
 using Application = Brivelin.CyCore.Application;
 
@@ -189,6 +191,58 @@ namespace Brivelin.PlugIns.PsiTherm3D.Tests
             V2DObjectList pieces = viewMan.ObjectV2DDictionary[label];
             Assert.NotEmpty(pieces.Cast<V2DObject>());
             Assert.All(pieces.Cast<V2DObject>(), piece => Assert.True(piece.Visible));
+        }
+
+        // A tetrahedron of a slab in a detail, refined at two points of its edge (0,0,0)-(3,0,0), given far point
+        // first as the sewing collects them: the refined tetrahedron and its new pieces fill it without overlap.
+        [Fact]
+        public void TetrahedronRefinedAtTwoEdgePointsIsFilledByItsPieces()
+        {
+            Application.DocManager.NewDocument(false, null);
+            Document doc = (Document)Application.DocList[Application.DocList.Count - 1];
+            PsiDetail3DElement detail = new PsiDetail3DElement(doc, new PsiDetail3DProperties());
+            Poly2 rect = new Poly2();
+            rect.Points.Add(new Vector2(0, 0));
+            rect.Points.Add(new Vector2(1, 0));
+            rect.Points.Add(new Vector2(1, 1));
+            SuperSlabElement slab = new SuperSlabElement(doc, new Matrix34(Matrix34.identityMatrix), rect,
+                new SuperSlabProperties(typeof(SuperSlabElement), 0, false));
+            detail.AddChildElement(slab, false);
+            MacroMesh mesh = new MacroMesh(0.001);
+            detail.DataMacroMesh = mesh;
+            foreach (double[] p in new[] { new[] { 0.0, 0, 0 }, new[] { 3.0, 0, 0 }, new[] { 0.0, 1, 0 }, new[] { 0.0, 0, 1 },
+                                           new[] { 2.0, 0, 0 }, new[] { 1.0, 0, 0 } })
+                mesh.coords.Add(new MeshNode(p[0], p[1], p[2], 0));
+
+            MacroTetraeder tetra = new MacroTetraeder(slab, 0, 1, 2, 3, true);
+            double whole = Math.Abs(tetra.CalcVolume(mesh));
+            List<MacroFemEle> pieces = tetra.Refine(0, 1, new List<int> { 4, 5 });
+
+            Assert.Equal(2, pieces.Count);
+            double sum = Math.Abs(tetra.CalcVolume(mesh)) + pieces.Sum(piece => Math.Abs(piece.CalcVolume(mesh)));
+            Assert.Equal(whole, sum, 9);
+        }
+
+        // A temperature label with the label tool's alignment (left, top) at (1,1): the text hangs below that point,
+        // and its frame line runs under the text, below the point.
+        [Fact]
+        public void FrameLineOfTopAlignedTemperatureLabelRunsUnderItsText()
+        {
+            Application.DocManager.NewDocument(false, null);
+            Document doc = (Document)Application.DocList[Application.DocList.Count - 1];
+            ViewManGraphics viewMan = new ViewManGraphics(doc, null);
+            IView view = Application.CreateView(doc, viewMan, doc.ActiveFoil, false);
+            TextProperties textProps = new TextProperties(typeof(TemperatureLabel), 0);
+            textProps.TextData.HAlign = CyGUI.Drawing.HAlignment.Left;
+            textProps.TextData.VAlign = CyGUI.Drawing.VAlignment.Top;
+            TemperatureLabel label = new TemperatureLabel(doc, null, view, true, textProps,
+                new TemperatureLabelProperties(), new Vector3(1, 1, 0), new Vector3(1, 1, 0));
+            label.Transformation.MoveTo(new Vector3(1, 1, 0));
+            doc.InsertExclusively(label, view.ViewMap, Document.UndoMode.On);
+
+            V2DLine frame = viewMan.ObjectV2DDictionary[label].Cast<V2DObject>().OfType<V2DLine>()
+                .Single(line => Math.Abs(line.Line.p1.y - line.Line.p2.y) < 1e-9);
+            Assert.True(frame.Line.p1.y < 1 - 1e-6, "frame line at y " + frame.Line.p1.y);
         }
     }
 }
