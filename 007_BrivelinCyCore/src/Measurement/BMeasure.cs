@@ -943,8 +943,7 @@ namespace Brivelin.CyCore.Measurement
                 minPointIndex = i;
               }
             }
-            // If no point is selected, nothing is removed from allIntrsctPnts, so the while loop
-            // only ends once every remaining point has been selected.
+            // If no point is selected, the points left lie beyond p2 and the loop ends.
             if (minPointIndex != -1)
             {
               if (!withStartOrEndPoint)
@@ -953,6 +952,8 @@ namespace Brivelin.CyCore.Measurement
               }
               allIntrsctPnts.RemoveAt(minPointIndex);
             }
+            else
+              break;
           }
 
           // Removes exact duplicates that survive the near-equality test in view coordinates, for
