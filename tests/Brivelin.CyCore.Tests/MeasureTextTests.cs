@@ -41,5 +41,52 @@ namespace Brivelin.CyCore.Tests
             props.RoundLastPlace05 = true;
             Assert.Equal(shown.ToString("f2"), props.GetFormatedText(value));
         }
+
+        /// <summary>Runs the check on DIN 1356 texts in metres, with the metre unit a units file defines.</summary>
+        private void InDinMetres(System.Action check)
+        {
+            var metre = new Brivelin.PrilaZo.UnitDescription(1, "m", "m", 1.0, 2);
+            Brivelin.PrilaZo.UnitDescriptionCollection lengths = Application.Settings.Unit.Units[1].Descriptions;
+            lengths.Add(metre);
+            try
+            {
+                props.ConformDIN1356 = true;
+                props.MeterAndCentimeter = true;
+                props.UseGlobalUnit = false;
+                props.MeasureUnit = metre.ID;
+                check();
+            }
+            finally
+            {
+                lengths.Remove(metre);
+            }
+        }
+
+        [Fact]
+        public void DinMetresShowAHalfCentimetreAsASuperscriptFive()
+        {
+            InDinMetres(() =>
+            {
+                Assert.Equal("1.235", props.GetFormatedText(1.234));
+                Assert.NotNull(props.TextModifier);
+            });
+        }
+
+        [Theory]
+        [InlineData(1.238, "+1.24")]
+        [InlineData(-1.238, "-1.24")]
+        public void DinHeightsInMetresRoundAwayFromZero(double value, string shown)
+        {
+            props.MeasureType = MeasureType.Height1;
+            InDinMetres(() => Assert.Equal(shown, props.GetFormatedText(value)));
+        }
+
+        [Fact]
+        public void DinHeightsBelowOneMetreKeepTheMetreToken()
+        {
+            props.MeasureType = MeasureType.Height1;
+            props.ShowMeasureUnit = true;
+            InDinMetres(() => Assert.Equal("+0.45 m", props.GetFormatedText(0.45)));
+        }
     }
 }
