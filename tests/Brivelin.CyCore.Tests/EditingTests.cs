@@ -142,5 +142,30 @@ namespace Brivelin.CyCore.Tests
             Assert.Equal(measure.Props.GetFormatedText(5.0), first.GetAutoText(0));
             Assert.NotEqual(measure.Props.GetFormatedText(4.0), first.GetAutoText(0));
         }
+
+        [Fact]
+        public void AMovedChainMeasureRebuildsItsLinesWhereItWasMoved()
+        {
+            var props = (MeasureProperties)Application.BaseProps.FindBaseProperties(typeof(BMeasure), (int)MeasureType.MultiNPoints);
+            var points = new Vector3List();
+            points.Add(new Vector3(0, 0, 0));
+            points.Add(new Vector3(2, 0, 0));
+            points.Add(new Vector3(5, 0, 0));
+            var measure = new BMeasure(doc, doc.Views[0], false, points, 0.5, true, MeasureType.MultiNPoints, props);
+            doc.Insert(measure, foil, Document.UndoMode.CreateItem);
+            var objects = new BaseObjectCollList();
+            objects.Add(measure);
+            var translations = new Vector3List();
+            translations.Add(new Vector3(0, 3, 0));
+
+            doc.MoveObjects(objects, translations, true);
+            // the lines are built again from the measure's points, as after a change of its properties
+            measure.CreateLines();
+
+            Assert.Equal(2, measure.Lines.Count);
+            AssertPoint(0, 3, measure.Lines[0].P1);
+            AssertPoint(2, 3, measure.Lines[1].P1);
+            AssertPoint(5, 3, measure.Lines[1].P2);
+        }
     }
 }
