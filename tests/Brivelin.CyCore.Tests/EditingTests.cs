@@ -3,6 +3,7 @@ using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Guides;
 using Brivelin.CyCore.Measurement;
+using Brivelin.CyCore.Sections;
 using Brivelin.CyCore.UndoRedo;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
@@ -166,6 +167,108 @@ namespace Brivelin.CyCore.Tests
             AssertPoint(0, 3, measure.Lines[0].P1);
             AssertPoint(2, 3, measure.Lines[1].P1);
             AssertPoint(5, 3, measure.Lines[1].P2);
+        }
+
+        private BSection AddSection()
+        {
+            var data = new SectionData(new SectionBox(new Vector3(0, 0, 0), new Vector3(1, 0, 0), new Vector3(0, 1, 0)));
+            var section = new BSection(doc, data, null, (BFoil)doc.Views[0].ViewMap.ViewFoil);
+            doc.InsertExclusively(section, doc.Views[0].ViewMap, "section");
+            return section;
+        }
+
+        [Fact]
+        public void ANewSectionSkipsEveryNameOnTheFoilWhateverTheirOrder()
+        {
+            BSection first = AddSection();
+            BSection second = AddSection();
+            // renamed by the user: the foil now lists B before A
+            first.Props.ObjectName = "B";
+            second.Props.ObjectName = "A";
+
+            Assert.Equal("C", AddSection().Props.ObjectName);
+        }
+
+        private static void Edit(BaseObject obj, Action<Filled2DProperties> change)
+        {
+            var data = (BasePropertiesCollList)obj.GetDataFromObject(true);
+            change((Filled2DProperties)data.GetTypedObject(typeof(Filled2DProperties)));
+            Assert.True(obj.ApplyDataToObject(data, null));
+        }
+
+        [Fact]
+        public void ANewWidthForAFlatPolylineKeepsItFlat()
+        {
+            var points = new Vector3List();
+            points.Add(new Vector3(0, 0, 0));
+            points.Add(new Vector3(2, 0, 0));
+            var poly = new BasePoly(doc, false, new Poly3(points, false), new Filled2DProperties(typeof(BasePoly), 0));
+            doc.Insert(poly, foil, Document.UndoMode.CreateItem);
+            Assert.Equal(0.0, poly.Height, 9);
+
+            Edit(poly, p => p.Width = 4);
+
+            Assert.Equal(4.0, poly.Width, 9);
+            Assert.Equal(0.0, poly.Height, 9);
+        }
+
+        [Fact]
+        public void AnAngleEditAloneTurnsTheArc()
+        {
+            var arc3 = new Arc3(new Vector3(0, 0, 0), 2, 1, new Vector3(2, 0, 0), new Vector3(0, 1, 0), Vector3.unitZ);
+            var arc = new BaseArc(doc, false, arc3, new Filled2DProperties(typeof(BaseArc), 0));
+            doc.Insert(arc, foil, Document.UndoMode.CreateItem);
+
+            Edit(arc, p => p.Angle = 0.5);
+
+            Assert.Equal(0.5, arc.Angle, 9);
+            Assert.Equal(4.0, arc.Width, 9);
+        }
+
+        /// <summary>Each object of a move with its own vector goes back by its own vector on undo.</summary>
+        [Fact]
+        public void UndoOfAMoveWithOneVectorPerObjectPutsEachObjectBack()
+        {
+            BaseLine a = AddLine(new Vector3(0, 0, 0), new Vector3(1, 0, 0));
+            BaseLine b = AddLine(new Vector3(0, 5, 0), new Vector3(1, 5, 0));
+            var objects = new BaseObjectCollList();
+            objects.Add(a);
+            objects.Add(b);
+            var translations = new Vector3List();
+            translations.Add(new Vector3(1, 0, 0));
+            translations.Add(new Vector3(0, 3, 0));
+            doc.MoveObjects(objects, translations, true);
+
+            doc.DocUndoManager.Undo();
+
+            a = (BaseLine)doc.FindBaseObjectByGuid(a.ObjectGuid);
+            b = (BaseLine)doc.FindBaseObjectByGuid(b.ObjectGuid);
+            Assert.Equal(0.0, a.StartPoint.x, 9);
+            Assert.Equal(0.0, a.StartPoint.y, 9);
+            Assert.Equal(0.0, b.StartPoint.x, 9);
+            Assert.Equal(5.0, b.StartPoint.y, 9);
+        }
+
+        /// <summary>A hidden foil that is deleted does not come back into the view at the next visibility change.</summary>
+        [Fact]
+        public void ADeletedHiddenFoilStaysOutOfTheView()
+        {
+            BFoil hidden = new BFoil(doc, "hidden", new WorkingPlane("hidden"));
+            doc.AddFoil(hidden, true);
+            var line = new BaseLine(doc, false, new Vector3(0, 0, 0), new Vector3(2, 0, 0), new Line2DProperties(typeof(BaseLine), 0));
+            doc.Insert(line, hidden, Document.UndoMode.None);
+            ViewMan2D viewMan = (ViewMan2D)doc.Views[0].ViewMap.ViewMan;
+            Assert.True(viewMan.ObjectV2DDictionary.ContainsKey(line));
+
+            viewMan.ViewVisibilities.ExcludedFoils.Add(hidden);
+            viewMan.AdjustVisibility();
+            Assert.False(viewMan.ObjectV2DDictionary.ContainsKey(line));
+
+            doc.Remove(hidden, Document.UndoMode.None);
+            viewMan.AdjustVisibility();
+
+            Assert.False(viewMan.ObjectV2DDictionary.ContainsKey(line));
+            Assert.False(viewMan.ObjectV2DDictionary.ContainsKey(hidden));
         }
     }
 }
