@@ -265,11 +265,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
 
                             materialList.Add( item );
                         }
-                        else
+                        else if( brush != null )
                         {
-                            System.IDisposable disposableBrush = brush as System.IDisposable;
-                            if( disposableBrush != null )
-                                disposableBrush.Dispose();
+                            brush.Dispose();
                         }
                     }
                     

@@ -286,8 +286,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
                                 item.PictureMaterial = item.CreateMaterialPicture();
                                 materialList.Add(item);
                             }
-                            else
+                            else if (item.GetBrush() != null)
                             {
+                                // An empty fill style gives no brush.
                                 item.GetBrush().Dispose();
                             }
                         }
