@@ -143,13 +143,12 @@ namespace Brivelin.CyCore.Graphics2D
 				ep.Param[0] = new EncoderParameter(Encoder.Quality, (long) props.Compression);
 
 				renderImage.Save(props.FileName, info, ep);
-				renderImage.Dispose();
 			}
 			else
 			{
 				renderImage.Save(props.FileName, props.CurrentFileFormat);
-				renderImage.Dispose();
 			}
+			renderImage.Dispose();
 			
 			return true;
 		}

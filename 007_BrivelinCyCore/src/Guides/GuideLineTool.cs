@@ -329,14 +329,6 @@ namespace Brivelin.CyCore.Guides
                     }
                 }
 
-                // Without a line snap, parallel types lose their direction until a line is snapped
-                // again.
-                if ((lineType == GuideLineType.Parallel || lineType == GuideLineType.ParallelDistance) && snapLine == null)
-                {
-                    snapDirection.x = 0;
-                    snapDirection.y = 0;
-                }
-
                 if (snapLine != null)
                 {
                     bool clear = true;
@@ -361,13 +353,16 @@ namespace Brivelin.CyCore.Guides
                     {
                         snapLine = null;
                         snapped = false;
-                        if (lineType == GuideLineType.Parallel || lineType == GuideLineType.ParallelDistance)
-                        {
-                            snapDirection.x = 0;
-                            snapDirection.y = 0;
-                        }
                     }
 
+                }
+
+                // Without a line snap, parallel types lose their direction until a line is snapped
+                // again.
+                if ((lineType == GuideLineType.Parallel || lineType == GuideLineType.ParallelDistance) && snapLine == null)
+                {
+                    snapDirection.x = 0;
+                    snapDirection.y = 0;
                 }
             }
         }

@@ -150,12 +150,11 @@ namespace Brivelin.CyCore.PlugIn
                     }
                 }
 			}
-			// the list file is not kept open once it is read
-			reader.Close();
 
 			}
 			finally
 			{
+				// the list file is not kept open once it is read
 				reader.Close();
 			}
 

@@ -1264,12 +1264,7 @@ namespace Brivelin.CyCore.Tools
       {
          // RemoveTemporaryHowButton removes items from tempHowButtonGuids, so a copy of the
          // list is enumerated.
-         System.Collections.Generic.List<Guid> guids = new System.Collections.Generic.List<Guid>();
-         foreach(Guid guid in tempHowButtonGuids)
-         {
-            guids.Add(guid);
-         }
-         foreach(Guid guid in guids)
+         foreach(Guid guid in tempHowButtonGuids.ToArray())
          {
             RemoveTemporaryHowButton(guid);
          }
