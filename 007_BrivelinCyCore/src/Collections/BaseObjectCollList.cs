@@ -1573,26 +1573,10 @@ namespace Brivelin.CyCore.Collections
             // includeDerivedObjects is true, subclasses of type also match. IsSubclassOf returns
             // false when type is an interface, so an interface type matches only through exact
             // equality.
+            // An object that occurs several times is collected once for each occurrence, so every
+            // occurrence is removed.
             for( var i=0; i<_data.Count; i++ )
             {
-                var IBo_to_be_deleted_found = false;
-                // An object already collected is added again for each further occurrence, so every
-                // occurrence is removed. This check uses reference equality, not Equals.
-                foreach( var IBo_to_be_deleted in blToBeDeleted )
-                {
-                    if( IBo_to_be_deleted == this[i] )
-                    {
-                        IBo_to_be_deleted_found = true;
-                        break;
-                    }
-                }
-
-                if( IBo_to_be_deleted_found )
-                {
-                    blToBeDeleted.Add( this[i] );
-                    continue;
-                }
-
                 var IBo = this[i];
                 if( IBo != null )
                 {
