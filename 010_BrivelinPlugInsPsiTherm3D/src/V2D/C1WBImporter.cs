@@ -161,7 +161,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.V2D
         private void CreateBoundaryElements(double thickness, BaseObjectCollList bocl)
         {
             if (myView.Document == null) { return; }
-            XmlNodeList boundaryElements = mySlabElementsNode.SelectSingleNode("BoundaryElements").SelectNodes("BoundaryElement");
+            XmlNode boundaryElementsNode = mySlabElementsNode.SelectSingleNode("BoundaryElements");
+            XmlNodeList boundaryElements = boundaryElementsNode != null ? boundaryElementsNode.SelectNodes("BoundaryElement") : null;
             if (boundaryElements != null)
             {
                 SlabNcBaseProperties props = C1WBImporter.PreSetSlabNcBaseProperties(0);
@@ -298,6 +299,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.V2D
             {
                 List<Poly2> polylist = new List<Poly2>();
                 List<Poly2> polylistolder = new List<Poly2>();
+                List<Poly2> polylistallolder = new List<Poly2>();
 
                 XmlNodeList il = GetPointList(superElement);
                 if (il != null)
@@ -317,6 +319,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.V2D
                         {
                             poly = new Poly2();
                             polylistolder.Add(poly);
+                            polylistallolder.Add(poly);
                         }
                         double x = GetDoubleValue(point, "X");
                         double y = GetDoubleValue(point, "Y");
@@ -324,9 +327,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.V2D
                     }
                 }
                 SimplyfyPoly2List(polylist);
-                SimplyfyPoly2List(polylistolder);
+                SimplyfyPoly2List(polylistallolder);
                 polyDictionary.Add(superElement, polylist);
-                polyDictionaryOleder.Add(superElement, polylistolder);
+                polyDictionaryOleder.Add(superElement, polylistallolder);
             }
 
             changed = false;
