@@ -119,10 +119,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.V2D
     {
       var mma = faceGroup.L.ParentDetail.DataMacroMesh;
 
-      SolidBrush brush = new SolidBrush(color);
-
       Vector2 vvert2D = new Vector2();
 
+      using (SolidBrush brush = new SolidBrush(color))
       foreach (var srfc in faceGroup.L)
       {
         // Faces with fewer than three indices cannot form a filled polygon and are skipped.
