@@ -207,6 +207,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.V2D
               ele.DrawBorder(plotManager, sPen);
             }
           }
+          sPen.Dispose();
 
         }
         catch
@@ -307,6 +308,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.V2D
         {
           ele.DrawBorder(plotManager, sPen);
         }
+        sPen.Dispose();
       }
 
       if(propsRef.drawIsotherms)
@@ -335,6 +337,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.V2D
             poly.DrawPoly(plotManager, plotDataRef, Color.Black, lPen.Width);
           }
         }
+        lPen.Dispose();
 
         // DrawFreeIsoWith, DrawFreeIsoTemp and DrawFreeIsoColor are indexed together, so the
         // temperature and colour arrays must be at least as long as DrawFreeIsoWith.
@@ -364,6 +367,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.V2D
                 }
               }
             }
+            lPen.Dispose();
           }
         }
       }
