@@ -210,7 +210,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
                 // example, length 3 with d 0.2 gives 3.2.
                 double wideTemp = dir.Length + d;
 
-                x = xform * tool.ReferenceplaneMatrix * Matrix34.Translation(s.x, s.y, s.z);
+                x = xform * Matrix34.Translation(s.x, s.y, s.z) * tool.ReferenceplaneMatrix;
                 double z = 0;
                 Poly3 temp3Dplane = new Poly3();
                 int index1 = temp3Dplane.Points.Add(x.MultPoint(new Vector3(-0.5 * d, z, -0.5 * wideTemp)));
