@@ -717,15 +717,15 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// Returns the edge at index item, or null when item is negative. The upper test uses &lt;=
-    /// count, so item == count returns the address one past the last edge.
+    /// Returns the edge at index item, or null when item is negative. The upper test uses &lt;
+    /// count, so item == count also returns null.
     /// </summary>
     internal static unsafe RoofCalc.RoofMath.CEdge* djw(RoofCalc.RoofMath.CEdgesXY* edges, int item)
     {
         if (item >= 0)
         {
             int count = (*(int*)((long)edges + 24L) - *(int*)((long)edges + 20L)) >> 4;
-            if (item <= count)
+            if (item < count)
             {
                 return (RoofCalc.RoofMath.CEdge*)(*(byte**)((long)edges + 20L) + item * 16);
             }
@@ -793,6 +793,7 @@ internal partial class Module1
         }
         *(double*)((long)Lot + 8L) = startX;
         *(double*)((long)Lot + 16L) = *(double*)((long)P1 + 16L);
+        *abst = Module1.vi(Lot, P);
     }
 
     /// <summary>
