@@ -920,7 +920,7 @@ internal partial class Module1
         *(double*)((int)P2 + 16) = y2;
         *(double*)((int)P2 + 24) = z2;
         double startY = *(double*)((int)P1 + 16);
-        double deltaX = *(double*)((int)P2 + 8) - startY;
+        double deltaX = *(double*)((int)P2 + 8) - *(double*)((int)P1 + 8);
         double deltaY = y2 - startY;
         double length = Math.Sqrt(deltaY * deltaY + deltaX * deltaX);
         if (length < 1E-06)
