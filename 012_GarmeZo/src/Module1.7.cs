@@ -700,6 +700,7 @@ internal partial class Module1
         if (roof != 0)
         {
             bbr((RoofCalc.CRoof*)roof);
+            delete((RoofCalc.CRoof*)roof, 184u);
         }
     }
 
