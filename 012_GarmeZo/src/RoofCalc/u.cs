@@ -724,10 +724,10 @@ internal unsafe partial class Module1
     internal static unsafe bool bcd(RoofCalc.CRoof *a, RoofCalc.CRoofArea *A)
     {
 
-        // The area's index is taken as the count including holes before it is appended, so it
+        // The area's index is taken as the area count before it is appended, so it
         // matches its position once added.
         bud(A, a);
-        int item = bce(a, true);
+        int item = bce(a, false);
         bvn(A, item);
         bhw((std.dm*)((sbyte*)a + 112), A);
         return true;
