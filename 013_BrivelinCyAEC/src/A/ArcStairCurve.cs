@@ -294,9 +294,8 @@ namespace A
             d1 = x - CenterX;
             d3 = y - CenterY;
             double num1 = Util.Sqrt(d1 * d1 + d3 * d3);
-            // A point off the circle by more than 1e-8 is rejected; the tolerance argument is not
-            // used for this check.
-            if (Util.Abs(num1 - Util.Abs(mRadius)) > 1E-08)
+            // A point off the circle by more than the tolerance (plus 1e-8) is rejected.
+            if (Util.Abs(num1 - Util.Abs(mRadius)) > tolerance + 1E-08)
             {
                 return false;
             }
