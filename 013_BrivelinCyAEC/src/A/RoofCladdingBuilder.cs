@@ -84,14 +84,14 @@ namespace A
 				{
 					next = 0;
 				}
-				RayXYZ candidate = new RayXYZ(true, surface.Points[j], surface.Points[next]);
+				RayXYZ candidate = new RayXYZ(true, other.Points[j], other.Points[next]);
 				if (candidate.Dir.Length > minLength)
 				{
 					foreach (object obj in edgeRays.Rays)
 					{
 						RayXYZ edgeRay = (RayXYZ)obj;
-						// The candidate edges come from the same surface as edgeRays, so the first
-						// edge longer than 0.001 will match its own ray.
+						// The candidate edges come from the other surface, so a match means an edge
+						// of both surfaces lies on one line.
 						if (RayXYZ.LineAboutLine(candidate, edgeRay, 0.0005, ref distance))
 						{
 							return j;
@@ -250,11 +250,11 @@ namespace A
 			else
 			{
 				// A horizontal face is only moved to its first point; a downward face is flipped
-				// by RotationX(1,0).
+				// by RotationX(-1,0).
 				matrix = Matrix34.Translation(-origin.x, -origin.y, -origin.z);
 				if (normal.z < -1E-12)
 				{
-					Matrix34 rotationX = Matrix34.RotationX(1.0, 0.0);
+					Matrix34 rotationX = Matrix34.RotationX(-1.0, 0.0);
 					matrix *= rotationX;
 				}
 			}
@@ -1398,7 +1398,7 @@ namespace A
 						double totalWidth = this.roofElement.RoofProps.CladdingProps.ValleyFlushingWidth * Util.Abs(secondNormal.z) + firstWidth;
 						double shift = firstWidth - 0.5 * totalWidth;
 						boardMatrix = Matrix34.Translation(0.0, shift, 0.0) * boardMatrix;
-						NcNode node = parent.CreateBeamNode(true, PP.L(54562), boardMatrix, eAxisPosture.XL, ray.Dir.Length, totalWidth, this.roofElement.RoofProps.CladdingProps.CladdingThickness + this.roofElement.RoofProps.CladdingProps.ValleyFlushingWidth, this.roofElement.mMatValleyBoard);
+						NcNode node = parent.CreateBeamNode(true, PP.L(54562), boardMatrix, eAxisPosture.XL, ray.Dir.Length, totalWidth, this.roofElement.RoofProps.CladdingProps.CladdingThickness + this.roofElement.RoofProps.CladdingProps.ValleyFlushingThickness, this.roofElement.mMatValleyBoard);
 						if (node == null)
 						{
 							result = null;
@@ -1703,6 +1703,10 @@ namespace A
 									}
 									else if (endInfo.TypeID == 5)
 									{
+										int savedCount = planeCount;
+										PlanePN savedFirst = planes[0];
+										PlanePN savedSecond = planes[1];
+										NcNode savedJoint = jointNode;
 										if (this.ComputeValleyJointPlanes(edge, end, endEdges[i], ref jointNode, ref planeCount, ref planes))
 										{
 											// Setting i to 1000 ends the loop once a joint with
@@ -1727,6 +1731,15 @@ namespace A
 													cutType = CncSaws.eVCutTyp.DOUBLE;
 												}
 											}
+										}
+										else if (savedCount > 0)
+										{
+											// The helper starts its planes from zero, so the plane
+											// found at the other edge is put back.
+											planeCount = savedCount;
+											planes[0] = savedFirst;
+											planes[1] = savedSecond;
+											jointNode = savedJoint;
 										}
 									}
 								}
