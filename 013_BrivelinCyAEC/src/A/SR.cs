@@ -164,9 +164,9 @@ namespace A
 			}
 			catch (Exception e)
 			{
-				// Any exception is logged by stack trace only, and the caller receives null, as
-				// for missing borders.
-				Logging.Log(this, e.StackTrace, LoggingType.Error);
+				// Any exception is logged with its message and stack trace, and the caller receives
+				// null, as for missing borders.
+				Logging.Log(this, e.ToString(), LoggingType.Error);
 				return null;
 			}
 		}
