@@ -76,7 +76,7 @@ namespace A
             }
             return pl;
          } catch {
-            return null;
+            throw;
          }
       }
 
