@@ -1066,7 +1066,7 @@ namespace A
                 Matrix34 transform2 = (parentSurface.Crease.CreaseDataReference as RoofCrease).GetMatrix();
                 RayXYZ rayXYZ2 = RayXYZ.TransCoordinates(rayXYZ, matrix);
                 Matrix34 transform3 = Matrix34.FromTwoPoints(rayXYZ2.Org, rayXYZ2.End) * transform;
-                NcNode ncNode = parentNode.CreateBeamNode(true, ResourceHelper.GetString(PP.L(24300)), transform3, eAxisPosture, rayXYZ2.Dir.Length, vector.x, vector.y, mRoofElement.MatRafter);
+                NcNode ncNode = parentNode.CreateBeamNode(true, ResourceHelper.GetString(PP.L(24300)), transform3, eAxisPosture, rayXYZ2.Dir.Length, vector.x, vector.y, mRoofElement.MatValleyBoard);
                 if (ncNode == null)
                 {
                     return null;
