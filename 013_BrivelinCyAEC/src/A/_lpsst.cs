@@ -330,7 +330,7 @@ namespace A
                         else
                         {
                             currentGoing -= delta;
-                            stairStepsInner[index].mGoing = currentGoing - delta;
+                            stairStepsInner[index].mGoing = currentGoing;
                             position = stairStepsInner[index].mDistance + stairStepsInner[index].mGoing;
                         }
                         k++;
