@@ -123,7 +123,10 @@ namespace Brivelin.CyAEC
 			{
 				// ChangedStory is cleared before the terrain rebuild runs.
 				bEnvironment.ChangedStory = null;
-				bEnvironment.Terrain.TerrainObject.Rebuild(false);
+				if (bEnvironment.Terrain.TerrainObject != null)
+				{
+					bEnvironment.Terrain.TerrainObject.Rebuild(false);
+				}
 				return;
 			}
 			finally
