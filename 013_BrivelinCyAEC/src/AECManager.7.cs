@@ -146,8 +146,9 @@ namespace Brivelin.CyAEC
                         catch (Exception exception)
                         {
                             Logging.Log(null, A.PP.L(0x80c), exception, LoggingType.Debug);
-                            // When rebuilding fails, the cladding is skipped. It is neither
-                            // clipped nor reinserted into the view.
+                            // When rebuilding fails, the cladding is skipped. It is not
+                            // clipped, but it is reinserted into the view.
+                            environment.Document.ViewManInsert(cladding, false);
                             continue;
                         }
                     }
