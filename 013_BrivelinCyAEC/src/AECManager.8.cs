@@ -356,12 +356,15 @@ namespace Brivelin.CyAEC
                 // Every item must be a BRoom.
                 BRoom iRoom = (BRoom)item;
 
-                // A room without a volume solid counts as volume 0 here, so any positive volume
-                // afterwards is treated as a change.
+                // A room without a volume solid has nothing to clip and is skipped.
                 double v1 = 0;
                 if (iRoom.VolumeSolid != null)
                 {
                     v1 = iRoom.VolumeSolid.Volume();
+                }
+                else
+                {
+                    continue;
                 }
 
                 foreach (Solid s1 in volSolidColl)
