@@ -93,9 +93,9 @@ namespace Brivelin.CyAEC
       SolidCollList PllSolAboveIntCladdingList     = null;
       SolidCollList PllSolAboveIntCladdingAllList  = null;
       SolidCollList PllSolBelowIntCladdingAllList  = null;
-      // Only the roof lookup uses the passed search scope; the roof solids themselves are always
-      // built with document scope.
-      BaseObjectCollList PllBRoofList = Environment.GetObjects(SearchScope, null, typeof(BaseRoof), true);
+      // The roof lookup and the roof solids both always use document scope, whatever scope the
+      // caller gives.
+      BaseObjectCollList PllBRoofList = Environment.GetObjects(ObjectSearchScope.Document, null, typeof(BaseRoof), true);
 
       // With no roofs found, every roof solid list stays null and is passed to the cut calls below
       // as null.
