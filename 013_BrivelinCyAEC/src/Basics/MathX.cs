@@ -512,6 +512,7 @@ namespace Brivelin.CyAEC.Basics
 					}
 					if (second >= 0)
 					{
+						simplified.Add(new Vector2(starts[second]));
 						for (int r = second + 1; r < starts.Count; r++)
 						{
 							if (valid[r] != 1)
@@ -530,7 +531,7 @@ namespace Brivelin.CyAEC.Basics
 								simplified.Add(new Vector2(starts[r]));
 							}
 						}
-						if (lastAdded < 0)
+						if (lastAdded < 0 && second < starts.Count - 1)
 						{
 							// If no point moved off the line, the last point is still appended so
 							// the end is kept.
