@@ -109,11 +109,14 @@ namespace Brivelin.CyAEC.Controls.OpeningConstruction
 		#region Private Methods
 
 		/// <summary>
-		/// Copies the casement's filling into the controls without firing change events; Casement
-		/// must be set first.
+		/// Copies the casement's filling into the controls without firing change events; with no
+		/// Casement set the controls are left as they are.
 		/// </summary>
 		internal void InitializeData()
 		{
+			if (this.casement == null)
+				return;
+
 			this.eventsLocked = true;
 
 			try
