@@ -36,6 +36,11 @@ namespace Brivelin.CyAEC.Controls.OpeningConstruction
 				{
 					components.Dispose();
 				}
+				if (this.fillingControl != null)
+				{
+					this.fillingControl.Dispose();
+					this.fillingControl = null;
+				}
 			}
 			base.Dispose( disposing );
 		}
