@@ -14,8 +14,8 @@ namespace Brivelin.CyAEC.Elements.Stair
         #region members
 
         /// <summary>
-        /// Only the wooden constructor, the copy of the dialog defaults and ReadDefaults set this
-        /// flag; serialization and the copy constructor leave it at false.
+        /// Only the wooden constructor, the copy constructor, the copy of the dialog defaults and
+        /// ReadDefaults set this flag; serialization leaves it at false.
         /// </summary>
         private bool mWoodenHandrail = false;
         private bool mCreateHandrail = true;
@@ -26,8 +26,7 @@ namespace Brivelin.CyAEC.Elements.Stair
         private double mDisplacement = 0.025;
 
         /// <summary>
-        /// Not serialized or copied, so it resets to 0 after a round trip through GetObjectData or
-        /// the copy constructor.
+        /// Not serialized, so it resets to 0 after a round trip through GetObjectData.
         /// </summary>
         private double mNewelDisplacement = 0;
 
@@ -53,8 +52,8 @@ namespace Brivelin.CyAEC.Elements.Stair
         private double mStavesThickness = 0.02;
         private double mStavesDiameter = 0.02;
         /// <summary>
-        /// Distance and displacement of the staves are not serialized or copied; they keep their
-        /// field defaults in restored or cloned instances.
+        /// Distance and displacement of the staves are not serialized; they keep their
+        /// field defaults in restored instances.
         /// </summary>
         private double mStavesDistance = 0.12;
         private double mStavesDisplacement = 0.015;
@@ -84,8 +83,7 @@ namespace Brivelin.CyAEC.Elements.Stair
             }
         }
         /// <summary>
-        /// Copies through CopyHandrailProperties, which skips the wooden flag, both displacements,
-        /// staves distance and staves displacement, so those keep their initial values here.
+        /// Copies every field through CopyHandrailProperties.
         /// </summary>
         public HandrailProperties(HandrailProperties source)
         {
@@ -161,8 +159,7 @@ namespace Brivelin.CyAEC.Elements.Stair
         #region ICloneable Members
 
         /// <summary>
-        /// Returns a new instance built by the copy constructor, so the fields that
-        /// CopyHandrailProperties skips come back at their initial values.
+        /// Returns a new instance built by the copy constructor.
         /// </summary>
         public object Clone()
         {
@@ -318,6 +315,11 @@ namespace Brivelin.CyAEC.Elements.Stair
         private void CopyHandrailProperties(HandrailProperties destin, HandrailProperties source)
         {
             destin.mCreateHandrail = source.mCreateHandrail;
+            destin.mWoodenHandrail = source.mWoodenHandrail;
+            destin.mDisplacement = source.mDisplacement;
+            destin.mNewelDisplacement = source.mNewelDisplacement;
+            destin.mStavesDistance = source.mStavesDistance;
+            destin.mStavesDisplacement = source.mStavesDisplacement;
             destin.mHandrail = source.mHandrail;
             destin.mHandrailform = source.mHandrailform;
             destin.mHandrailHeight = source.mHandrailHeight;
