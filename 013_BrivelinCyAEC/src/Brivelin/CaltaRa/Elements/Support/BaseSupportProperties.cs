@@ -274,8 +274,8 @@ namespace Brivelin.CyAEC.Elements.Support
 				lineProps.ReadDefaults(eventArgs);
 
 				// User material stored for this type and support type, else a new default
-				// material. It is appended, so a material already at index 0 stays the one
-				// Material returns.
+				// material. It replaces any material already in the list, so Material
+				// returns it.
 				AECMaterial currentMaterial=(AECMaterial)AECManager.UserMaterials[UniqueTypeDescription, (int)supportType, 0];
 				if(currentMaterial==null)
 				{
@@ -283,6 +283,11 @@ namespace Brivelin.CyAEC.Elements.Support
 				}
 				if(currentMaterial!=null)
 				{
+					if(materials.Count>0)
+					{
+						materials.DisposeVisuMaterials();
+						materials.Clear();
+					}
 					int index=materials.Add(currentMaterial);
 				}
             }
@@ -348,7 +353,10 @@ namespace Brivelin.CyAEC.Elements.Support
 			lineProps.WriteDefaults(eventArgs);
 
             // Users materials
-            AECManager.UserMaterials.Add(new AECMaterialContainerElement(UniqueTypeDescription, (int)supportType, 0, materials[0] as AECMaterial));
+            if(materials.Count>0)
+            {
+                AECManager.UserMaterials.Add(new AECMaterialContainerElement(UniqueTypeDescription, (int)supportType, 0, materials[0] as AECMaterial));
+            }
             // Only the first material is stored as the user default, keyed by type and support
             // type. User materials are written separately; the return value is the result of
             // persisting the config.
