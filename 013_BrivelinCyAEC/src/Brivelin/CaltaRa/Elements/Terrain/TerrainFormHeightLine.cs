@@ -68,7 +68,7 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 				w1.Points.AddRange(newPoints);
 				// Adds a matching phantom point after the last point, mirrored through it, so the
 				// last real segment also has four control points.
-				w1.Points.Add(newPoints[newPoints.Count - 1] + (newPoints[newPoints.Count - 2] - newPoints[newPoints.Count - 1]));
+				w1.Points.Add(newPoints[newPoints.Count - 1] + (newPoints[newPoints.Count - 1] - newPoints[newPoints.Count - 2]));
 
 				// The plan drawing always uses 16 samples per segment, independent of the Segments
 				// setting used for terrain heights.
@@ -193,7 +193,7 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 				Poly3 w1 = new Poly3();
 				int q = w1.Points.Add(newPoints[0] + (newPoints[0] - newPoints[1]));
 				w1.Points.AddRange(newPoints);
-				w1.Points.Add(newPoints[newPoints.Count - 1] + (newPoints[newPoints.Count - 2] - newPoints[newPoints.Count - 1]));
+				w1.Points.Add(newPoints[newPoints.Count - 1] + (newPoints[newPoints.Count - 1] - newPoints[newPoints.Count - 2]));
 
 				int resolution = P.Segments;
 				double u;
