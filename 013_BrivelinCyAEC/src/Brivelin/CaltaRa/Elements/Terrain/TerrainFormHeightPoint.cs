@@ -79,6 +79,7 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 						viewMan.InsertLineSegment(this, new Vector3(basePoint.x - q, basePoint.y - q, basePoint.z), new Vector3(basePoint.x + q, basePoint.y + q, basePoint.z), lProps, V2DObjectBehaviorFlags.Highlight | V2DObjectBehaviorFlags.Editable);
 						viewMan.InsertLineSegment(this, new Vector3(basePoint.x + q, basePoint.y - q, basePoint.z), new Vector3(basePoint.x - q, basePoint.y + q, basePoint.z), lProps, V2DObjectBehaviorFlags.Highlight | V2DObjectBehaviorFlags.Editable);
 					}
+					gr.Dispose();
 				}
 			}
 		}
@@ -215,9 +216,9 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 				throw new BaseArgumentException(A.PP.L(48875)/*TerrainFormHeightPointProperties expected.*/, A.PP.L(4369)/*destination*/);
 
 			base.CopyValuesTo(destination);
-			// The destination receives a reference to the same Vector3, not a copy, so a later
-			// in-place Translate on one also moves the other.
-			destLine.point					= this.point;
+			// The destination receives its own copy of the Vector3, so a later in-place
+			// Translate on one does not move the other.
+			destLine.point					= (Vector3)this.point.Clone();
 			this.textProps.CopyValuesTo(destLine.textProps);
 		}
 
