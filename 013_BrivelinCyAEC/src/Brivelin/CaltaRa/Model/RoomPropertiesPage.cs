@@ -44,14 +44,15 @@ public partial class RoomPropertiesPage : CyUserDialogPage
 			else
 			{
 				cmbApartments.Enabled = true;
+				cmbApartments.Items.Add(ResourceHelper.GetString("19553"));
 				IApartmentEnumerator enumerator = bBuilding.Apartments.GetEnumerator();
 				try
 				{
 					while (enumerator.MoveNext())
 					{
 						BApartment current = enumerator.Current;
-						// Items are added in Apartments order, so a combo index lines up with a
-						// position in that collection.
+						// Items follow the no-apartment entry in Apartments order, so combo index i
+						// lines up with position i - 1 in that collection.
 						cmbApartments.Items.Add(current.Props.ObjectName);
 					}
 				}
@@ -87,7 +88,7 @@ public partial class RoomPropertiesPage : CyUserDialogPage
 			if (flag)
 			{
 				// Index 0 stands for no apartment. Any other index i maps to Apartments[i - 1].
-				if (cmbApartments.SelectedIndex == 0)
+				if (cmbApartments.SelectedIndex <= 0)
 				{
 					// The room is taken out of the old apartment's room list before the link is
 					// cleared, so the list and the Apartment reference stay in step.
@@ -100,6 +101,10 @@ public partial class RoomPropertiesPage : CyUserDialogPage
 				}
 				else
 				{
+					if (roomProperties.Apartment != null && roomProperties.Apartment != bBuilding.Apartments[cmbApartments.SelectedIndex - 1] && roomProperties.Parent != null && roomProperties.Apartment.Props.Rooms.Contains((BRoom)roomProperties.Parent))
+					{
+						roomProperties.Apartment.Props.Rooms.Remove((BRoom)roomProperties.Parent);
+					}
 					roomProperties.Apartment = bBuilding.Apartments[cmbApartments.SelectedIndex - 1];
 					// The Contains check keeps the room from being listed twice when the same
 					// apartment is chosen again.
