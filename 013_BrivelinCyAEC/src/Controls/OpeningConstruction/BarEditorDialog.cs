@@ -430,6 +430,7 @@ namespace Brivelin.CyAEC.Controls.OpeningConstruction
                         {
                             _Cons = barArrData.BarArrangement.Parent.Parent.Parent;
                             _profilesCb.Items.Clear();
+                            if (_Cons != null)
                             foreach (Profile profile in _Cons.Profiles)
                             {
                                 // Combo box items follow the order of _Cons.Profiles, so a
