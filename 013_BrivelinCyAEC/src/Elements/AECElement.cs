@@ -1362,6 +1362,7 @@ namespace Brivelin.CyAEC.Elements
 			}
 			catch
 			{
+				throw;
 			}
 			finally
 			{
@@ -1728,9 +1729,12 @@ namespace Brivelin.CyAEC.Elements
         {
             Vector3 translation = new Vector3(0.0f, 0.0f, offset);
             Move(translation, false);
-            foreach (AECElement element in Children)
+            if (!IsTreeElement)
             {
-                element.OnFoilLevelChanged(story, offset);
+                foreach (AECElement element in Children)
+                {
+                    element.OnFoilLevelChanged(story, offset);
+                }
             }
         }
 		/// <summary>
@@ -1973,6 +1977,10 @@ namespace Brivelin.CyAEC.Elements
 		/// <returns>Found parent of type defined by 'sysType'.</returns>
         public object FindParent(Type sysType)
         {
+            if (sysType == null)
+            {
+                return parent;
+            }
             // Subclasses do match here, and this element itself is checked first.
             if (IsTypeEqual(sysType))
             {
