@@ -85,7 +85,7 @@ namespace Brivelin.CyAEC.Elements
         if( unitLength != null )
         {
           // Thickness and height are formatted in that unit and placed after the base description.
-          return String.Format( "BaseBearerLengthString",
+          return String.Format( ResourceHelper.GetString( "BaseBearerLengthString" ),
             base.ItemDescription, unitLength.FormatValue( Thickness, false ), unitLength.FormatValue( Height, false ) );
         }
 
