@@ -452,10 +452,9 @@ namespace Brivelin.CyAEC.Elements
                     ventBox.Box(new Vector3(props.VentilationWidth, props.FlueDimension, stryHght), stryInd+1, stryInd+1, stryInd+1);
                     ventBox.Translate(flueX, flueY, 0.0);
                     st = Solid.Difference(st, ventBox); // Cut flues space
-                    // After the ventilation opening the next flue starts at two gaps plus a fixed
-                    // 0.1, not one gap plus VentilationWidth, so flue positions depend on
-                    // VentilationWidth only through the gap size.
-                    flueX = 2.0 * flueHorzSpace + 0.1;
+                    // After the ventilation opening the next flue starts at two gaps plus
+                    // VentilationWidth, so all openings stay evenly spaced.
+                    flueX = 2.0 * flueHorzSpace + props.VentilationWidth;
                 }
 
                 for (int i = 0; i < Props.FluesCount; i++)
@@ -711,9 +710,8 @@ namespace Brivelin.CyAEC.Elements
             if (box)
             {
                 Solid sol = new Solid();
-                // Depth and Width go in here in the opposite order to the centring shift, which
-                // matches only for a square footprint.
-                sol.Box(new Vector3(this.Depth, this.Width, this.Height));
+                // Width and Depth go in here in the same order as the centring shift.
+                sol.Box(new Vector3(this.Width, this.Depth, this.Height));
                 sol.Translate(-0.5 * this.Props.Width, -0.5 * this.Props.Depth, 0.0);
                 sol.Transform(this.transformation.Matrix);
 
