@@ -347,6 +347,7 @@ namespace Brivelin.CyAEC.Elements
 
 				if(baseCutOutProps.AutoHeight)
 				{
+					transformation.Move(0, 0, 0.5 * (parentHeight - Height));
 					Height = parentHeight;
 				}
 
