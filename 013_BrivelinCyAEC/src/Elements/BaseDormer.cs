@@ -92,11 +92,12 @@ namespace Brivelin.CyAEC.Elements
 
                 // now, rebuild is called for the real dormer to obtain valid
                 //  solids
-				Rebuild();
+				bool rebuilt = Rebuild();
 				
                 // The preview takes its solids from the temporary main roof, because that roof's
-                // rebuild produced the geometry with this dormer cut into it.
-                if (tmpMainRoof != null)
+                // rebuild produced the geometry with this dormer cut into it. A successful
+                // Rebuild has added them already.
+                if (tmpMainRoof != null && !rebuilt)
                 {
                     // and finally we can fill the preview object here
                     // with all solids from the tempMainRoof containing
@@ -1434,7 +1435,7 @@ namespace Brivelin.CyAEC.Elements
 					// the stored foil GUID; any exception yields null.
 					BaseRoof aecRoof		= this.ParentSection.ParentObject as BaseRoof;
 
-					if (aecRoof.ParentStory != null)
+					if (aecRoof != null && aecRoof.ParentStory != null)
 						return aecRoof.ParentStory;
 
 					if (this.Document == null)
