@@ -786,6 +786,7 @@ namespace Brivelin.CyAEC.Elements
 					case BaseHoleProperties.ContourType.Polygon:
 						if (oldPoly != null)
 						{
+                            elementContour.Clear();
                             if (polyIsCircle)
                             {
                                 // A polygon taken from a circle has its start at the right-hand
