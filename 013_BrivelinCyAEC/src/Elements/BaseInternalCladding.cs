@@ -388,6 +388,10 @@ namespace Brivelin.CyAEC.Elements
 			// leaving stale geometry.
 			ClearSolidGeometry();
 
+			// Without a room there is no contour to extrude.
+			if (room == null)
+				return;
+
 			// get default material
 			int defMatIndex = CladdingProps.Materials[0].VisuMaterialIndex;
 
