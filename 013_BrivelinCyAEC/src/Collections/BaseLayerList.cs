@@ -26,11 +26,12 @@ namespace Brivelin.CyAEC.Collections
 
 		#region Init
 		/// <summary>
-		/// Sets the owning layout again after deserialization (the owner is not serialized).
+		/// Sets the owning layout again after deserialization (the owner is not serialized), and
+		/// so each layer's owner and index, which the layers do not store either.
 		/// </summary>
 		public void OnDeserialization(BaseLayoutProperties parentLayout)
 		{
-			tb = parentLayout;
+			SetRange(parentLayout);
 		}
 
 		/// <summary>

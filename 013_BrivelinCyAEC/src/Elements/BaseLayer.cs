@@ -131,8 +131,8 @@ namespace Brivelin.CyAEC.Elements
 		/// <param name="context">StreamingContext</param>
 		protected BaseLayer(SerializationInfo info,
 							StreamingContext context) {
-			// Only these six values are read. layerIndex is left at 0 and parentLayout at null, so
-			// Material stays null until ParentLayout is set.
+			// Only these six values are read. layerIndex and parentLayout are set again by the
+			// owning list once it is deserialized (BaseLayerList.OnDeserialization).
 			loadBearing = (bool)info.GetValue("LoadBearing", typeof(bool));
 			name = (string)info.GetValue("Name", typeof(string));
 			width = (double)info.GetValue("Width", typeof(double));
