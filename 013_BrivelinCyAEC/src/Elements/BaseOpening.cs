@@ -536,7 +536,7 @@ namespace Brivelin.CyAEC.Elements
 					// assign the inner and outer material IDs
 					this.AssureOpeningSolidMaterialIDs();
 				}
-				this.openingPolys = this.openingSolid.FacesPolys();
+				this.openingPolys = this.openingSolid != null ? this.openingSolid.FacesPolys() : null;
 				this.UpdateAnchorPoints();
 				bool res = this.UpdateMeasureLines();
 				this.TransformOpeningSolid(this.openingSolid);
@@ -1528,11 +1528,14 @@ namespace Brivelin.CyAEC.Elements
 					MemoryStream chunkContentStream = new MemoryStream(reader.ReadBytes(chunkContentSize));
 				contours = (BaseOpeningContourList) CyUtil.Serialization.Util.DefaultFormatter.Deserialize(chunkContentStream);				
 				chunkContentStream.Close();
-				fileChunk.Close();
 			}
 			catch(Exception ex)
 			{
 				Logging.Log(null , AECStrings.CY_EXCEPTIONNOTACTIVATE_OPENING , ex.ToString() , LoggingType.Error);
+			}
+			finally
+			{
+				fileChunk.Close();
 			}
 			return contours;
 		}	
@@ -1706,6 +1709,10 @@ namespace Brivelin.CyAEC.Elements
 
         public double GetVolume(params object[] options)
         {
+            if (this.elementContour == null)
+            {
+                return 0.0;
+            }
             Solid solid = this.CreateOpeningSolid(false);
             double rval = solid.Volume();
             solid.Dispose();
@@ -1713,6 +1720,10 @@ namespace Brivelin.CyAEC.Elements
         }
         public VolumeResult GetVolumeResult(params object[] options)
         {
+            if (this.elementContour == null)
+            {
+                return null;
+            }
             Solid solid = this.CreateOpeningSolid(false);
             VolumeResult result = FormulaCreator.CreateVolumeResult(solid);
             return result;
