@@ -23,7 +23,7 @@ namespace Brivelin.CyAEC.Elements
             ISceneNode sceneNode = GetVisualizationObject();
             // An empty world bound means nothing is left to show, so the node is never handed to
             // the view.
-            if (sceneNode.WorldBounds.Empty) return; // wholly outside of zone?
+            if (sceneNode == null || sceneNode.WorldBounds.Empty) return; // wholly outside of zone?
             // The current selection and highlight state is copied onto the node before insertion
             // so the view draws it in that state at once.
             sceneNode.Selected = objectSelected;
