@@ -700,9 +700,8 @@ namespace Brivelin.CyAEC.Elements
 
         public override AECRoofElement NewRoof(RoofStyleBaseProperties props, bool createVisuMats)
         {
-            // createVisuMats is not passed on; the new roof never creates visualization materials
-            // here.
-            return new BaseRoof(props as RoofStyleProperties, false);
+            // createVisuMats is passed on; the new roof creates visualization materials when requested.
+            return new BaseRoof(props as RoofStyleProperties, createVisuMats);
         }
 
         protected override void InitRoofLayers()
