@@ -1053,15 +1053,6 @@ namespace Brivelin.CyAEC.Elements
 				return;
 			}
 
-			// Create aperture polygon.
-			Poly2 holePoly = GetAperturePoly();
-			if (holePoly == null)
-			{
-				// No aperture polygon could be created for some reason.
-				return;
-			}
-			Vector2 center = holePoly.GetCenter();
-
 			//------------------------------------------------------
 			// Opening polygon.
 			if (parentStory == null)
@@ -1078,6 +1069,15 @@ namespace Brivelin.CyAEC.Elements
 			{
 				return;
 			}
+
+			// Create aperture polygon.
+			Poly2 holePoly = GetAperturePoly();
+			if (holePoly == null)
+			{
+				// No aperture polygon could be created for some reason.
+				return;
+			}
+			Vector2 center = holePoly.GetCenter();
 
 			// Stair must stand just below the ceiling.
 			BaseCeiling ceiling = FindCeilingAtCenter(holePoly);
@@ -1254,6 +1254,9 @@ namespace Brivelin.CyAEC.Elements
 			// just called in FloorPlan
 			BStairText newText =
 				new BStairText(objectDocument, this, Application.ActiveView, textProps);
+			// The text places itself at GetAutoPosition; a Move would shift it further and end
+			// its automatic placement.
+			objectDocument.Insert(newText, Foil, Document.UndoMode.None);
 			
 			FireBaseObjectModifiedEvent(BaseObjectEventDescription.ObjectModified, null);
 			// The handler unsubscribes itself so the label is created only once per stair, even
