@@ -186,7 +186,7 @@ namespace Brivelin.CyAEC.Elements
       {
         viewMan.InsertLineSegment(this,
                                   pos,
-                                  new Vector3(pos.x, pos.y, SupportProps.Height),
+                                  new Vector3(pos.x, pos.y, pos.z + SupportProps.Height),
                                   LineProperties.Default,
                                   Brivelin.CyCore.V2D.V2DObjectBehaviorFlags.None);
         this.InsertSolid2DRep(viewMan, this.SupportProps.LineProps, FillProperties.Empty);
@@ -213,9 +213,10 @@ namespace Brivelin.CyAEC.Elements
       switch (nameCase)
       {
         case TypeNameCase.Capitalize:
-          return ResourceHelper.GetString("strAecCatBaseSupportRectangularName");
         case TypeNameCase.FirstLower:
-          return ResourceHelper.GetString("strAecCatBaseSupportEllipticalName");
+          return ResourceHelper.GetString(this.SupportProps.SupportType == SupportType.Rectangular ?
+                                          "strAecCatBaseSupportRectangularName" :
+                                          "strAecCatBaseSupportEllipticalName");
         case TypeNameCase.Plural:
           return ResourceHelper.GetString("strAecCatSupports");
       }
