@@ -190,9 +190,13 @@ namespace Brivelin.CyAEC.Elements
             if (!AECManager.OpeningOverlapsStory(op, this.Foil))    //  Opening is not intersecting the story. No rebuild it would not be effective.
                 return;
 
-            // Every wall found on the adjacent stories is rebuilt; a null or empty list does
-            // nothing.
-            BaseWallList wallList = GetWallsFromAdjacentStory(op, true, true);
+            // Every wall the opening hits on the story above and the story below, as the flags
+            // ask, is rebuilt; an empty list does nothing.
+            BaseWallList wallList = new BaseWallList();
+            if (storyAbove && GetWallsFromAdjacentStory(op, true, true) is BaseWallList above)
+                wallList.AddRange(above);
+            if (storyBelow && GetWallsFromAdjacentStory(op, false, true) is BaseWallList below)
+                wallList.AddRange(below);
 
             if (wallList == null || wallList.Count == 0)
                 return;
@@ -535,7 +539,7 @@ namespace Brivelin.CyAEC.Elements
                     if (wallSides[0].Segments.Count > 0)
                         p = new Vector2(wallSides[0].Segments[wallSides[0].Segments.Count - 1].p2);
                     else
-                        p = new Vector2(topViewEdgesIntersected[0]);
+                        p = new Vector2(topViewEdgesIntersected[1]);
                     innerPolyStartIndex = 0;
                     dir = topViewEdgesIntersected[1].SubtractNormalized(topViewEdgesIntersected[0]);
                     break;
@@ -963,7 +967,10 @@ namespace Brivelin.CyAEC.Elements
                 int i15 = Solids.Add(solid);
             }
             else
+            {
+                solid.Dispose();
                 return false;
+            }
 
             return true;
         }
