@@ -709,7 +709,7 @@ namespace Brivelin.CyAEC.Elements
           Poly2 poly = GetLayerContour(i, layerStart, layerEnd, layoutLocation);
           if (poly != null)
           {
-            FillProperties fillStyle = LayoutProps.Materials[i].FillStyle;
+            FillProperties fillStyle = LayoutProps.Materials.Count > i ? LayoutProps.Materials[i].FillStyle : new FillProperties();
             Poly2List poly2List = ClipWithOpenings(poly);
             if (poly2List != null && poly2List.Count > 0)
             {
