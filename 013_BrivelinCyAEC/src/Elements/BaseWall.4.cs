@@ -240,7 +240,7 @@ namespace Brivelin.CyAEC.Elements
 								}
 							}
 							//
-							if (faceIndex + 1 < ((System.Collections.Generic.List<LineProperties>)Props.WallFaceLineProps).Count) faceIndex++;
+							if (segment.IsInside && (faceIndex + 1 < ((System.Collections.Generic.List<LineProperties>)Props.WallFaceLineProps).Count)) faceIndex++;
 						}
 						else
 						{
