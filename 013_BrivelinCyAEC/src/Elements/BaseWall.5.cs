@@ -35,7 +35,7 @@ namespace Brivelin.CyAEC.Elements
             destWall.topViewEdgesIntersected = (Poly2)TopViewEdgesIntersected.Clone();
             destWall.innerPoly = (Poly2)innerPoly.Clone();
             destWall.wallSides = new WallSideArray(wallSides);
-            destWall.wallSides.Owner = this;
+            destWall.wallSides.Owner = destWall;
             destWall.topMatID = topMatID;
             destWall.bottomMatID = bottomMatID;
             destWall.lateralMatID = lateralMatID;
@@ -302,6 +302,7 @@ namespace Brivelin.CyAEC.Elements
                     layerIndex = LayoutProps.Layers.Count - 1;
                 }
                 Poly3ExList polyList = GetWallSideFacePolys(wallSideIndex, layerIndex, false);
+                if (polyList == null) return area;
                 foreach (Poly3Ex poly in polyList)
                 {
                     if (poly.ContourCount > 0)
