@@ -559,7 +559,7 @@ namespace Brivelin.CyAEC.Elements
             this.anchorPointsStartIndex += 2;
             if (this.anchorPointsStartIndex >= 4)
             {
-                this.anchorPointsStartIndex = 0;
+                this.anchorPointsStartIndex -= 4;
             }
         }
 
@@ -569,7 +569,7 @@ namespace Brivelin.CyAEC.Elements
             this.anchorPointsStartIndex += 2;
             if (this.anchorPointsStartIndex >= 4)
             {
-                this.anchorPointsStartIndex = 0;
+                this.anchorPointsStartIndex -= 4;
             }
         }
 
