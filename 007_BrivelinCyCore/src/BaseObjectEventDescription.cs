@@ -85,6 +85,7 @@ namespace Brivelin.CyCore
 		ModifiedRemoved,
 		ModifiedViewMan,
 		ModifyCutoutAdded,
+		ModifyCutoutRemoved,
 		Move,
 		MovedObject,
 		Moving,

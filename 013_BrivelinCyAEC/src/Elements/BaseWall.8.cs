@@ -90,7 +90,7 @@ namespace Brivelin.CyAEC.Elements
 			{
 				this.RemoveOpeningFromWall(childElement, true, true);
 				AECManager.UpdateOneWall(this, true);
-				this.FireBaseObjectModifiedEvent(BaseObjectEventDescription.ModifyCutoutAdded, childElement, true);
+				this.FireBaseObjectModifiedEvent(BaseObjectEventDescription.ModifyCutoutRemoved, childElement, true);
 			}
 		}
 
@@ -435,11 +435,11 @@ namespace Brivelin.CyAEC.Elements
 			if( twoc == null )
 				return;
 
-			// When all three of these options are set, the list is left as it is. The option for
-			// complete inner walls is not part of this check.
+			// When all four of these options are set, the list is left as it is.
 			if( twoc.AssignInnerWalls &&
 				twoc.AssignOuterWalls &&
-				twoc.AssignPartialOuter )
+				twoc.AssignPartialOuter &&
+				twoc.AssignCompleteInnerWalls )
 				return;	//no filtering required -> shortcut
 
 			BaseObjectCollList filterList = new BaseObjectCollList();
