@@ -203,8 +203,8 @@ namespace Brivelin.CyAEC.Elements
 
 		public override bool IsMutableBy(Modifications modification)
 		{
-			if(FlagSet.AnyFlagsSet(modification,Modifications.ObjectAltering|Modifications.PropertyAltering|Modifications.Moving))
-				return false;
+			// Every modification is allowed, moving and property edits too; inside a wall the
+			// constraint below keeps the window in it.
 			return true;
 		}
 
@@ -585,6 +585,7 @@ namespace Brivelin.CyAEC.Elements
 				{
 					if(loadedMaterials == null)
 						loadedMaterials = new MaterialList();
+					loadedMaterials.Clear();
 					// have to replace materials which are used by the winProps,
 					// hence we clone the list of the winProps and replace its materials with its
 					// visualizationMaterials, thus getting the union of the property-materials and the loaded ones without double
@@ -748,7 +749,7 @@ namespace Brivelin.CyAEC.Elements
 				BaseOpeningProperties openProps = OpeningProps;
 				BaseWindowProperties winProps = WindowProps;
 				
-				if(winProps != null && objectSize != null)
+				if(winProps != null && objectSize != null && elementContour != null)
 				{					
 					Matrix4 mat;
 					// The mirror is baked into the geometry itself, with faces reverted to keep
