@@ -279,7 +279,8 @@ namespace Brivelin.CyAEC.Elements.Ceiling
             bbox = opening.GetBBox();
 
             var ceilingProj = insertionCeiling.Contour.GetBBox();
-            ceilingProj.Translate(new Vector2(insertionCeiling.Transformation.ExtractTranslate()));
+            var ceilingTranslation = new Vector2(insertionCeiling.Transformation.ExtractTranslate());
+            ceilingProj.Translate(ceilingTranslation);
 
             // Each overflow shifts both the point and the box, so the later checks see the
             // corrected box. If the opening is wider than the ceiling, the min checks run last and
@@ -304,6 +305,10 @@ namespace Brivelin.CyAEC.Elements.Ceiling
                 currentPoint.x += ceilingProj.min.x - bbox.min.x;
                 bbox.Translate(ceilingProj.min.x - bbox.min.x, 0.0);
             }
+
+            // The contour is in the ceiling's local coordinates, so the box is moved back by the
+            // ceiling translation before its corners are tested.
+            bbox.Translate(-ceilingTranslation.x, -ceilingTranslation.y);
 
             Vector2 vertex1 = new Vector2(bbox.min.x, bbox.max.y);
             Vector2 vertex2 = new Vector2(bbox.max.x, bbox.max.y);
