@@ -154,10 +154,14 @@ namespace Brivelin.CyAEC.Elements.Chimney
 			symbol = (V2DObjectList)info.GetValue("symbol", typeof(V2DObjectList));
 
 			// The storey list is only read from version 1 and the symbol file from version 3. For
-			// older streams these fields stay null.
+			// older streams the storey list starts empty and the symbol file stays null.
 			if (DataVersion >= 1)
 			{
 				storyGuidList = (GuidCollList)info.GetValue("storyGuidList", typeof(GuidCollList));
+			}
+			else
+			{
+				storyGuidList = new GuidCollList();
 			}
 
 			if (DataVersion >= 3)
@@ -211,6 +215,10 @@ namespace Brivelin.CyAEC.Elements.Chimney
 			if (symbol != null)
 			{
 				props.symbol = new V2DObjectList(symbol);
+			}
+			else
+			{
+				props.symbol = null;
 			}
 			props.symbolFile = symbolFile;
 		}
@@ -367,6 +375,14 @@ namespace Brivelin.CyAEC.Elements.Chimney
 					// One material per ChimneyMaterial value, in enum order. A stored user
 					// material is used if present, otherwise the database default for that name.
 					materialValues = Enum.GetValues(typeof(ChimneyMaterial));
+					if (materials.Count > 0)
+					{
+						materials.DisposeVisuMaterials();
+						materials.Clear();
+					}
+					// Placeholder storey for the inner material, replaced by UpdateMaterials.
+					storyGuidList = new GuidCollList();
+					storyGuidList.Add(Guid.Empty);
 					for (int n = 0; n < materialValues.Length; n++)
 					{
 						//	get material
