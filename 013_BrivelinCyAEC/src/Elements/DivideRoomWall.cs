@@ -149,13 +149,12 @@ namespace Brivelin.CyAEC.Elements
         /// </summary>
         public override void ConstructSolidGeometry()
         {
-            // With coincident end points no solid is built, and Solids stays cleared from the last
-            // run or empty.
-            if (Util.NearZero(centerLine.p1.GetDistanceTo(centerLine.p2))) return;
-
             // The old node and solids are discarded first so that Solids holds only the new solid.
             if (this.visualizationObject != null) this.DisposeVisualizationObject(false);
             ClearSolidGeometry();
+
+            // With coincident end points no solid is built, and Solids is left empty.
+            if (Util.NearZero(centerLine.p1.GetDistanceTo(centerLine.p2))) return;
             Poly3List lists = new Poly3List();
             System.Collections.ArrayList arraylist = new System.Collections.ArrayList();
             Poly2 poly = new Poly2(); // For hull poly
@@ -368,9 +367,9 @@ namespace Brivelin.CyAEC.Elements
             get
             {
                 // The solid is built on demand. If the wall has no length, Solids stays empty and
-                // indexing it throws.
+                // null is returned.
                 if (Solids == null || Solids.Count == 0) ConstructSolidGeometry();
-                return Solids[0];
+                return Solids.Count > 0 ? Solids[0] : null;
             }
         }
     }
