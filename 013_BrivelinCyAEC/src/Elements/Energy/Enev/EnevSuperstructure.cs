@@ -329,10 +329,13 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
 							double RsiValue = this.rsiValue;
 							double rseValue = this.rseValue;
 							// Double division does not throw, so a UWert of 0 gives Infinity in
-							// the inner term and a lambda of 0, and when 1/U equals Rsi + Rse the
-							// result is infinite. In these cases the catch fallback is not
-							// reached.
-							return (L / (1 / UWert - rseValue - RsiValue));
+							// the inner term, and when 1/U is at or below Rsi + Rse the
+							// denominator is not positive. These cases return the same value as
+							// the catch fallback.
+							double denominator = 1 / UWert - rseValue - RsiValue;
+							if (!(denominator > 0) || double.IsInfinity(denominator))
+									return 10000.0;
+							return (L / denominator);
 					}
 					catch
 					{
