@@ -789,6 +789,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
                         myNewSuperLayer.Thickness = layer.Width;
 
                         myNewSection.LayerList.Add(myNewSuperLayer);
+                        ++iCount;
                     }
                     // All layers of the layout go into one section covering the whole area, so a
                     // layout never yields more than one section here.
