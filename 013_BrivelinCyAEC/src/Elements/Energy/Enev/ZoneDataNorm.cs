@@ -70,7 +70,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             // The norm is stored boxed as the enum, so it is read with GetValue and the enum type.
             normTyp						=(eEnergyNorm)info.GetValue("NormType",typeof(eEnergyNorm));
             // The as cast yields null if the stored object has another type; ZoneList is then null
-            // and later copies will throw inside their logged try block.
+            // and copies treat it as empty.
             zoneList					=info.GetValue("ZoneList", typeof(BaseList<ZoneDataSet>)) as BaseList<ZoneDataSet>;
         }
 
@@ -94,16 +94,21 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
             {
                 des.normTyp			=normTyp;
                 // The destination list is cleared first so a copy never keeps zones from before;
-                // if des is this instance the source list is emptied too.
+                // if des is this instance the source list is emptied too. A missing list on
+                // either side counts as an empty one.
+                if (des.zoneList == null)
+                    des.zoneList = new BaseList<ZoneDataSet>();
                 des.zoneList.Clear();
                 // Each zone is copied with CloneUndo, which keeps the zone ID, so a copied norm
                 // refers to the same zones as the source.
-                foreach (ZoneDataSet item in zoneList)
-                    des.zoneList.Add(item.CloneUndo() as ZoneDataSet);
+                if (zoneList != null)
+                    foreach (ZoneDataSet item in zoneList)
+                        des.zoneList.Add(item.CloneUndo() as ZoneDataSet);
             }
             catch (Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
+                throw;
             }
         }
 
