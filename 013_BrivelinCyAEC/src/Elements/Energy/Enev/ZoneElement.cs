@@ -473,10 +473,10 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
         /// </summary>
         public override object Clone()
         {
-            // The copy keeps the source's roomGuid; it is this instance whose roomGuid is replaced
+            // The source keeps its roomGuid; it is the copy whose roomGuid is replaced
             // with a fresh Guid.
             ZoneElement element = new ZoneElement(this);
-            roomGuid = Guid.NewGuid();
+            element.roomGuid = Guid.NewGuid();
             return element;
         }
 
@@ -571,6 +571,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
         {
             base.OnNewStoryInserted(story, offset);
             BRoom containingRoom = null;
+            if (parentRoom != null)
             foreach (BRoom newRoom in story.Rooms)
             {
                 BRoom r = newRoom as BRoom;
@@ -597,7 +598,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
 
 
             // This reads parentRoom.Floor and needs a parent room to have been found above.
-            bool check = (this.Foil).Equals( parentRoom.Floor.Foil);
+            bool check = parentRoom != null && (this.Foil).Equals( parentRoom.Floor.Foil);
 
         }
 
@@ -662,7 +663,8 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
                             {
                                 Document.ViewManRemove(this, false);
                                 // we take the parentRoom's contour
-                                roomPoly = new Poly2Ex(ParentRoom.Contour);
+                                if (ParentRoom != null)
+                                    roomPoly = new Poly2Ex(ParentRoom.Contour);
 
                     
                                 Document.ViewManInsert(this, false);
