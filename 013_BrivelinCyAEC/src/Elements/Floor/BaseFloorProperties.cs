@@ -322,13 +322,20 @@ namespace Brivelin.CyAEC.Elements.Floor
 
             }
 
-            // A user-saved material is appended to any already present, and the built-in default
+            // A user-saved material replaces any already present, and the built-in default
             // is created only if the list is still empty.
             AECMaterial aecDefaultMat =
                 AECManager.UserMaterials[UniqueTypeDescription, 0, 0];
 
             if (aecDefaultMat != null)
+            {
+                if (materials.Count > 0)
+                {
+                    materials.DisposeVisuMaterials();
+                    materials.Clear();
+                }
                 materials.Add(aecDefaultMat);
+            }
 
             if (materials.Count == 0)
             {
