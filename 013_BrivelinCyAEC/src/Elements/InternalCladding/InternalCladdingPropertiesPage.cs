@@ -152,9 +152,9 @@ namespace Brivelin.CyAEC.Elements.InternalCladding
 				if (layoutProps != null)
 					layoutProps.AdjustLayout(internalCladdingProperties.Thickness);
 
-                // The write-back path returns UpdateCanceled even though the values were applied;
-                // callers rely on this specific result.
-                result = UpdateDialogDataResult.UpdateCanceled;
+                // The values were applied, so the write-back path reports UpdateOk
+                // like the read path does.
+                result = UpdateDialogDataResult.UpdateOk;
             }
             updatingDialogData = false;
 
