@@ -280,7 +280,7 @@ namespace Brivelin.CyAEC.Elements.Layer
 			if (Brivelin.CyMath.Util.NearEqual(oldThickness, newThickness))
 				return;
 
-			if (oldThickness < newThickness)
+			if (oldThickness < newThickness && _layers.Count > 0)
 			{
 				// grow the first layer
 				_layers[0].Width += newThickness - oldThickness;
@@ -506,6 +506,10 @@ namespace Brivelin.CyAEC.Elements.Layer
 						break;
 					}
 
+					// Stored layers exist, so the old materials are dropped before new ones are added.
+					if (prefixIndex == 0)
+						this.DisposeAndClearMaterials();
+
 					if (option != null && option.Value != null)
 						layer.LoadBearing = (bool)option.Value;
 					else // keep old value
@@ -544,8 +548,8 @@ namespace Brivelin.CyAEC.Elements.Layer
 					if(keepLooping == true)
 					{
 						// Materials are appended here even though the layers are replaced only
-						// later. If old materials remain in the list, the indices of materials and
-						// layers can drift apart.
+						// later. The old materials were removed at index 0, so the indices of
+						// materials and layers stay paired.
 						int matIndex = this.Materials.Add(mat);
 
 						// add layer
