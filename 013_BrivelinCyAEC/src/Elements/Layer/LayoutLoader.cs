@@ -153,8 +153,9 @@ namespace Brivelin.CyAEC.Elements.Layer
 
         return lp;
       }
-      catch
+      catch(System.Exception ex)
       {
+        Brivelin.PrilaZo.Logging.Log(this, "Error loading layout file!", ex.ToString(), LoggingType.Error);
         if(stream != null) stream.Close();
         return null;
       }
