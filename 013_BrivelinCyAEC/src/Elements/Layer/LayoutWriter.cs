@@ -85,8 +85,7 @@ namespace Brivelin.CyAEC.Elements.Layer
 
       try
       {
-        Stream stream = new FileStream(fileName, FileMode.Create);
-
+        using(Stream stream = new FileStream(fileName, FileMode.Create))
         using(BrivelinFile chnksFile = new BrivelinFile())
         {
           chnksFile.Header.Signature = CYG_CHUNK_ID_LAYOUT_FILEHEAD;
@@ -115,8 +114,9 @@ namespace Brivelin.CyAEC.Elements.Layer
 
           // our base props: THIS MUST BE THE FIRST CHUNK!
           chunk = WriteBaseProps(layoutProps);
-          if (chunk != null)
-            chnksFile.Chunks.Add(chunk);
+          if (chunk == null)
+            return false;
+          chnksFile.Chunks.Add(chunk);
 
           IAECMaterialEnumerator e = layoutProps.Materials.GetEnumerator();
           while(e.MoveNext())
@@ -173,13 +173,8 @@ namespace Brivelin.CyAEC.Elements.Layer
             }
           }          
           
-          bool success = chnksFile.Write(stream);
+          return chnksFile.Write(stream);
         }
-
-
-        stream.Close();
-
-        return true;
       }
       catch(Exception ex)
       {
