@@ -120,8 +120,10 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction {
 			//-----------------------------
 			// now create main chunk containing the actual CyBarArrangement data
 			//-----------------------------
+			Stream stream = null;
 			try {
-				Stream stream = new FileStream(targetFileName, FileMode.Create);
+				stream = new FileStream(targetFileName, FileMode.Create);
+				bool ret = false;
 
 				using (BrivelinFile cygFile = new BrivelinFile()) {
 					cygFile.Header.Signature = CYG_CHUNK_ID_BARARRANGEMENT_FILEHEAD;
@@ -146,14 +148,17 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction {
 						int idx = cygFile.Chunks.Add(fileChunkPreview);
 					}
 
-					bool ret = cygFile.Write(stream);
+					ret = fileChunk != null && cygFile.Write(stream);
 				}
 
 				stream.Close();
-				return true;
+				return ret;
 			}
 			catch (Exception ex) {
 				Logging.Log(this, "Writer.ErrorMessageBoxText", ex, LoggingType.Error);
+				if (stream != null) {
+					stream.Close();
+				}
 				return false;
 			}
 		}
