@@ -236,10 +236,10 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction {
 			} else {
 				destination.axis = new Line2(this.axis);
 			}
-			destination.directional = false;
-			destination.angle = 0;
-			destination.length = 0;
-			destination.infiniteLength = false;
+			destination.directional = this.directional;
+			destination.angle = this.angle;
+			destination.length = this.length;
+			destination.infiniteLength = this.infiniteLength;
 		}
 
 		#endregion
