@@ -201,8 +201,8 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 			{
 				this.nodeRightOutside = null;
 			}
-			// The source filling is cloned, so it must not be null here.
-			this.filling = (Filling)source.filling.Clone();
+			// The source filling is cloned; a missing filling stays missing.
+			this.filling = (source.filling != null) ? (Filling)source.filling.Clone() : null;
 			this.fittings = (BaseList<FittingBase>)source.fittings.Copy();
 		}
 
@@ -329,7 +329,18 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 			{
 				this.nodeRightOutside = null;
 			}
-			this.filling.CopyValuesFrom(source.filling);
+			if (source.filling == null)
+			{
+				this.filling = null;
+			}
+			else if (this.filling != null)
+			{
+				this.filling.CopyValuesFrom(source.filling);
+			}
+			else
+			{
+				this.filling = (Filling)source.filling.Clone();
+			}
 			this.fittings.CopyValuesFrom(source.fittings);
 		}
 		#endregion
