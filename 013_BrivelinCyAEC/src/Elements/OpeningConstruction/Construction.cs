@@ -195,6 +195,11 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 			if (source == this)
 				return;
 
+			name = source.name;
+			flags = source.flags;
+			width = source.width;
+			height = source.height;
+			parapetHeight = source.parapetHeight;
 			raster.CopyValuesFrom(source.raster);
 			frame.CopyValuesFrom(source.frame);
 			profiles.CopyValuesFrom(source.profiles);
