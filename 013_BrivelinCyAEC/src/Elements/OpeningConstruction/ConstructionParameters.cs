@@ -196,7 +196,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 		protected string name;
 		protected readonly RasterNode node0;
 		protected readonly RasterNode node1;
-		protected readonly RasterNode node2;
+		protected RasterNode node2;
 		protected double length;
 		protected double distance;
 		protected bool fixedLengthsOnly;
@@ -325,8 +325,8 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 			// them. These nodes must exist before the call below, or it fails on null.
 			this.node0 = new RasterNode(srcParam.node0);
 			this.node1 = new RasterNode(srcParam.node1);
-			// If this node2 is null, DeepCopyFieldsTo leaves it null, because it copies into node2
-			// only when both sides have one.
+			// If this node2 is null, DeepCopyFieldsTo leaves it null, because the source has none
+			// either.
 			this.node2 = srcParam.node2 != null ? new RasterNode(srcParam.node2) : null;
 
 			srcParam.DeepCopyFieldsTo(this);
@@ -516,13 +516,14 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 
 			destination.node0.CopyValuesFrom(this.node0);
 			destination.node1.CopyValuesFrom(this.node1);
-			// The readonly node2 cannot change between null and non-null here. A destination
-			// without a third node keeps none, and a destination that has one keeps its old values
-			// when the source has none.
-			if (destination.node2 != null) {
-				if (this.node2 != null) {
-					destination.node2.CopyValuesFrom(this.node2);
-				}
+			// The destination's node2 follows the source: it is dropped when the source has none,
+			// created when missing, and otherwise updated in place.
+			if (this.node2 == null) {
+				destination.node2 = null;
+			} else if (destination.node2 == null) {
+				destination.node2 = new RasterNode(this.node2);
+			} else {
+				destination.node2.CopyValuesFrom(this.node2);
 			}
 
 			destination.length = this.length;
