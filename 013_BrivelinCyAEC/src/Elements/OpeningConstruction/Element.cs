@@ -243,7 +243,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 			Vector3 sweepPath = Vector3.unitY * profile.Depth;
 			Solid pSolid = new Solid();
 			
-			pSolid.Sweep(outline,sweepPath, matIndexOutside, matIndexOutside, matIndexOutside);
+			pSolid.Sweep(outline,sweepPath, matIndexOutside, matIndexInside, matIndexOutside);
 			
 			// translate solid
 			pSolid.Translate(0,this.Parent.DepthOffset+this.depthOffset,0);
