@@ -572,10 +572,10 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 				if ((diffToCompare == 1 && diffToResult > 1) || (diffToCompare > 1 && diffToResult == 1))
 				{
 					result.RemoveAt(i);
-					break;
+					return;
 				}
 			}
-			// This removal always runs, even when a break has already removed an index.
+			// This removal runs only when the loop found no mismatched span.
 			result.RemoveAt(result.Count - 2);
 		}
 
