@@ -279,7 +279,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 		{
 			// Throws if name is null; the constructors set it to empty or a copied value, but the
 			// Name setter accepts null.
-			return   name.GetHashCode()
+			return   StringComparer.CurrentCultureIgnoreCase.GetHashCode(name)
 						 ^ width.GetHashCode()
 						 ^ depth.GetHashCode();
 		}
