@@ -285,6 +285,8 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
                     else
                         constructionFile = value;
                 }
+                else
+                    constructionFile = value;
             }
         }
 
