@@ -109,6 +109,9 @@ namespace Brivelin.CyAEC.Elements.Openings
     // show dialog to add information
     private void OnAdd(object sender, EventArgs e)
     {
+      if (openingPoly == null)
+        return;
+
       Vector2 p = new Vector2();
       EditPointDialog dlg = new EditPointDialog(p);
       dlg.Title = ResourceHelper.GetString("EDIT_OPENING_GENERATOR_PAGE_TITLE");
@@ -259,7 +262,7 @@ namespace Brivelin.CyAEC.Elements.Openings
 
       foreach (Vector2 v in openingPoly.Points)
       {
-        int i = lbPoints.Items.Add(string.Format("EDIT_OPENING_GENERATOR_POINT_FORMAT", v.x.ToString("F3"), v.y.ToString("F3")));
+        int i = lbPoints.Items.Add(string.Format(ResourceHelper.GetString("EDIT_OPENING_GENERATOR_POINT_FORMAT"), v.x.ToString("F3"), v.y.ToString("F3")));
       }
     }
 
