@@ -200,6 +200,8 @@ namespace Brivelin.CyAEC.Elements.Openings
 
 		private void OnAddPointClick(object sender, EventArgs e)
 		{
+			if (polygon == null) 
+				return;
 			var point = new Vector2();
 			var dialog = new EditPointDialog(point) {Title = ResourceHelper.GetString("InsertPointTitle")};
 
@@ -314,6 +316,8 @@ namespace Brivelin.CyAEC.Elements.Openings
 
 		private void OnRoundContourClick(object sender, EventArgs e)
 		{
+			if (polygon == null) 
+				return;
 			// Round vertices of polygon points
 			foreach (var pnt in polygon.Points)
 			{
