@@ -115,7 +115,7 @@ namespace Brivelin.CyAEC.Elements.Openings
         public override bool WriteDefaults(CyDialogDefaultsEventArgs eventArgs)
         {
             // The base class already persists the configuration. This persists it again and
-            // returns that second result.
+            // returns false if either step fails.
             bool ok = base.WriteDefaults(eventArgs);
 
             CyConfigCategory category = eventArgs.ConfigCategory;
@@ -124,7 +124,7 @@ namespace Brivelin.CyAEC.Elements.Openings
                 return false;
             }
 
-            return category.Configuration.PersistChanges();
+            return category.Configuration.PersistChanges() && ok;
         }
 
         #endregion // ICyDialogDefaultsProvider Members overrides
