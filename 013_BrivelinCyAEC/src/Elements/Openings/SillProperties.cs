@@ -575,13 +575,13 @@ namespace Brivelin.CyAEC.Elements.Openings
         /// </summary>                
         public virtual bool ReadDefaults(CyDialogDefaultsEventArgs eventArgs)
         {
-            // The sub-data defaults are read only when no category is given. The return value is
-            // true only in that case.
+            // The sub-data defaults are read only when a category is given. The return value is
+            // true only in that case. Both sills write the same keys, the outside one last, so
+            // the stored values are the outside sill's and the inside sill keeps its own.
             bool global = true;
 
-            if (eventArgs.ConfigCategory == null)
+            if (eventArgs.ConfigCategory != null)
             {
-                bool r = inside.ReadDefaults(eventArgs);
                 bool r2 = outside.ReadDefaults(eventArgs);
             }
             else
