@@ -592,9 +592,9 @@ namespace Brivelin.CyAEC.Elements.Roof
                 if (rc != null)
                 {
 
-                    // crease.ParentSection is the one checked here, but rc.ParentSection is the
-                    // one read, so an rc with no parent section throws here.
-                    if (crease.ParentSection != null)
+                    // rc.ParentSection is checked before its parent object is read, so an rc
+                    // with no parent section is skipped.
+                    if (rc.ParentSection != null)
                     {
                         if (this.Equals(rc.ParentSection.ParentObject))
                         {
