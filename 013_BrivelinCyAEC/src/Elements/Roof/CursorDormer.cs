@@ -152,14 +152,14 @@ namespace Brivelin.CyAEC.Elements.Roof
 				}
 				else
 				{
-					// For a vertical normal, n counts the sign tests; an odd count adds a
+					// For a vertical normal, n counts the sign tests; a count above one adds a
 					// RotationX(-1,0) flip.
 					Vector3 dd = new Vector3(0, 0, 1);
 					double t = Vector3.GetLambdaPlumb(new Vector3(), dd, normal);
 					int n = 1;
 					if (t<0) { ++n; }
 					if (direction.z < 0) { ++n; }
-					if ((n % 2) != 0)
+					if (n > 1)
 					{
 						Matrix34 m = Matrix34.RotationX(-1, 0);
 						matrix *= m;
