@@ -78,7 +78,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 				}
 			}
 
-			return oMoveHeight;
+			return Util.Abs(oMoveHeight) > 0.00001 ? oMoveHeight : 0;
 		}
 
 
