@@ -200,9 +200,12 @@ namespace Brivelin.CyAEC.Elements.Roof
 
 
 			dst = destination as DormerBaseProperties;
+			eDormerTypes oldTyp = dst.mTyp;
 
 			base.CopyValuesTo (destination);
 			CopyDormerValues(dst, this);
+			if(dst.mTyp != oldTyp)
+				dst.InitShaping();
 		}
 
 		/// <summary>
@@ -222,8 +225,11 @@ namespace Brivelin.CyAEC.Elements.Roof
 				throw new BaseArgumentException("source is not DormerBaseProperties. The source must be a dormer roof!");
 
 
+			eDormerTypes oldTyp = mTyp;
 			base.CopyValuesFrom (source);
 			CopyDormerValues(this, src);
+			if(mTyp != oldTyp)
+				InitShaping();
 		}
 
 		public bool AddDialogPages(CyDialogPageArgs args) 
@@ -307,11 +313,14 @@ namespace Brivelin.CyAEC.Elements.Roof
 
 				// The stored value is cast directly, so an option holding a different type throws
 				// here.
+				eDormerTypes oldTyp = mTyp;
 				CyConfigOption opt = category.Options["TYPE"];
 				if ( opt!= null && opt.Value != null )
 					mTyp = (eDormerTypes) opt.Value;
 				else
 					mTyp = eDormerTypes.Shed;
+				if ( mTyp != oldTyp )
+					InitShaping();
 
 				opt = category.Options["WIDTH"];
 				if ( opt!= null && opt.Value != null )
