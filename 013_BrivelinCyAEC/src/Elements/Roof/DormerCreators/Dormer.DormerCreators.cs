@@ -340,10 +340,12 @@ namespace Brivelin.CyAEC.Elements.Roof.DormerCreators
             CreaseLeft.Height = HeightAtBaseLine.Value;
             CreaseRight.Height = HeightAtBaseLine.Value;
             // The drop over the front overhang at the main roof pitch becomes the horizontal
-            // overhang of each wing at its own pitch. A wing pitch of zero divides by zero.
+            // overhang of each wing at its own pitch. A flat wing keeps its stored overhang.
             double defoffset = CreaseFront.Overhang * Util.Tan(roofSection.GetCrease(0).Pitch);
-            CreaseLeft.Overhang = defoffset / Util.Tan(CreaseLeft.Pitch);
-            CreaseRight.Overhang = defoffset / Util.Tan(CreaseRight.Pitch);
+            double tanLeft = Util.Tan(CreaseLeft.Pitch);
+            double tanRight = Util.Tan(CreaseRight.Pitch);
+            if (tanLeft != 0) CreaseLeft.Overhang = defoffset / tanLeft;
+            if (tanRight != 0) CreaseRight.Overhang = defoffset / tanRight;
             // The base realization runs only after the wing creases have been updated.
             base.Realize(roofSection, roofStyle, sectionIndex);
         }
