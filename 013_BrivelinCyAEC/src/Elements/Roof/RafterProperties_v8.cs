@@ -259,7 +259,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 					if((vCfgOption != null) && (vCfgOption.Value != null))
 						this.height			=	(double)(vCfgOption.Value);
 					else
-						this.height			=	0.16;
+						this.height			=	0.2;
 
 					// Option
 					vCfgOption				=	vCatRafter.Options[A.PP.L(54336	/*"mAngle"*/)];
