@@ -520,7 +520,8 @@ namespace Brivelin.CyAEC.Elements.Roof
             
             //4.Add section
             int index = prop.RoofSections.Add(clonedSection);
-            clonedSection.ParentObject = roof.NewRoof(prop, false) as BaseRoof;
+            if (roof != null)
+            { clonedSection.ParentObject = roof.NewRoof(prop, false) as BaseRoof; }
             
             return clonedSection;
         }
