@@ -59,6 +59,14 @@ namespace Brivelin.CyAEC.Elements.Roof
 
         #endregion
 
+        /// <summary>
+        /// A copy of all values; every member is a value, so the copy shares nothing.
+        /// </summary>
+        public object Clone()
+        {
+            return MemberwiseClone();
+        }
+
         public virtual void GetObjectData(SerializationInfo info, StreamingContext context)
         {
             info.AddValue("CladdingThickness", mCladdingThickness);

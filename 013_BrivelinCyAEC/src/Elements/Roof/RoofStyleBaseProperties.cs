@@ -874,9 +874,8 @@ namespace Brivelin.CyAEC.Elements.Roof
 			destination.defaultSection  		= source.defaultSection.Clone() as RoofSection;
 			destination.defaultVergeProps 		= source.defaultVergeProps.Clone() as VergeDetailsProperties;
 			destination.DefaultKerfDepth   		= source.DefaultKerfDepth;
-			// Cladding properties are shared by reference, unlike the other members, which are
-			// cloned.
-			destination.claddingProps			= source.claddingProps;
+			// Cladding properties are cloned like the other members.
+			destination.claddingProps			= source.claddingProps.Clone() as RoofCladdingProperties;
 			// Requires the destination transform list to hold at least as many entries as the
 			// source.
 			destination.trans3DColl.CopyValuesFrom(source.trans3DColl);
