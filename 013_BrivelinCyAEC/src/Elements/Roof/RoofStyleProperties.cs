@@ -775,6 +775,7 @@ namespace Brivelin.CyAEC.Elements.Roof
             destination.mTag = source.mTag;
             destination.mToCreate = source.mToCreate;
             destination.mAlignment = source.mAlignment;
+            destination.mCatName = source.mCatName;
         }//CopyMembers(destination,source)
 
         /// <summary>
