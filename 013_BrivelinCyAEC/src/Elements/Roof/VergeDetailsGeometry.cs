@@ -76,10 +76,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 					}
 					else
 					{
-						// The same offsets are used again here, so this branch gives the same
-						// points as the first.
-						ptOffsetPlus = midPoint + perpendicularVectorPlus * 2.0;
-						ptOffsetMinus = midPoint + perpendicularVectorMinus * 2.0;
+						// The offsets are swapped here, so each plane is tried on the opposite
+						// side of the ray.
+						ptOffsetPlus = midPoint + perpendicularVectorMinus * 2.0;
+						ptOffsetMinus = midPoint + perpendicularVectorPlus * 2.0;
 						surfacePlane.Point = Vector3.PiercingVertialWidthPlane( ptOffsetPlus, surfacePlane.Point, surfacePlane.Normal );
 						neighbourSurfacePlane.Point = Vector3.PiercingVertialWidthPlane( ptOffsetMinus, neighbourSurfacePlane.Point, neighbourSurfacePlane.Normal );
 					}
