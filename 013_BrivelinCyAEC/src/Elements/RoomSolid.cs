@@ -55,6 +55,8 @@ namespace Brivelin.CyAEC.Elements{ using A = Brivelin.CyAEC;
 		public RoomSolid(RoomSolid source) : base(source)
 		{		
 			this.matID = source.matID;
+			this.parentRoom = source.parentRoom;
+			this.roomGuid = source.roomGuid;
 		}
 
 		//Constructor for Serialization
