@@ -320,6 +320,10 @@ namespace Brivelin.CyAEC.Elements.Stair
             CyConfigOption cOpt;
             // Passing true to the indexer appears to create the option if it is missing; the null
             // check still guards against a failed lookup.
+            cOpt = cGroup.Options[DefaultSettings.StairType, true];
+            if (cOpt != null)
+                cOpt.Value = this.mStairType;
+
             cOpt = cGroup.Options[DefaultSettings.StairHeight, true];
             if (cOpt != null)
                 cOpt.Value = this.mStairHeight;
@@ -335,6 +339,10 @@ namespace Brivelin.CyAEC.Elements.Stair
             cOpt = cGroup.Options[DefaultSettings.StairGoing, true];
             if (cOpt != null)
                 cOpt.Value = this.mGoing;
+            
+            cOpt = cGroup.Options[DefaultSettings.StairStepHeight, true];
+            if (cOpt != null)
+                cOpt.Value = this.mStepHeight;
             
             cOpt = cGroup.Options[DefaultSettings.StairLevelStart, true];
             if (cOpt != null)
@@ -476,6 +484,7 @@ namespace Brivelin.CyAEC.Elements.Stair
             destination.mDistanceStepToStringboard = source.mDistanceStepToStringboard;
             destination.mHeadway = source.mHeadway;
             destination.mStairAperture = source.mStairAperture;
+            destination.mWoodenStair = source.mWoodenStair;
             // The handrails are cloned rather than shared, so editing one stair's handrail does
             // not change the copy.
             destination.mHandrailLeft = source.mHandrailLeft.Clone() as HandrailProperties;
