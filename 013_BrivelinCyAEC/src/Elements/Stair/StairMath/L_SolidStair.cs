@@ -152,7 +152,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 									// polygon from the panel underside upwards, so that it ends at
 									// the landing edge.
 									ret3							= new Poly3(arc.CreateDiffPoly2(this),
-										arc.mLevelZ - this.mProps.FlightpanelThickness);
+										arc.mLevelZ - this.mProps.FlightpanelThickness - this.mProps.StepThickness);
 
 									verts							= new Vector3(0.0,0.0,1.0);
 							
