@@ -369,6 +369,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						// Laengenabweichung setzen
 						errorHeight				= steps * this.mGoing - arc.GetElemLenght();
 						sc.mProps.StairSteps -= correctionSteps;
+						sc.mProps.StairHeight	= sc.mProps.StairSteps * this.mHeightStair;
 					}
 				}
 			}
@@ -952,9 +953,12 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 
 
 
+			    cntArc = 0;
 			    // Laufe durchgeht alle Landingelemente
 			    for (CurveBaseEle run = elem[0]; run != null; run = run.mNextElement)
 			    {
+				    if (run is A.LinearStairCurve)
+					    cntArc						++;
 				    // Ist es ein Podestelement
 				    if (run is A.ArcStairCurve)
 				    {
@@ -1010,10 +1014,9 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 								    s.Translate(point.x - 0.5 * xyc,point.y - 0.5 * xyc,zPoint - h);
 
 								    // The box is placed under the start of the following flight
-								    // and cuts the flight piece before that landing, which is the
-								    // most recent one, since cntArc has already passed every
-								    // flight.
-								    pieces[cntArc - 1].Difference(s);
+								    // and cuts that flight's piece, since cntArc counts the
+								    // flights before it.
+								    pieces[cntArc].Difference(s);
 							    }
 						    }
                         
