@@ -96,7 +96,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             foreach (Vector2 vecB in innerList) {
                 if (thisLine.p1.x > vecB.x) {
                     int idxB = innerList.IndexOf(vecB);
-                    if (innerList[idxB + 1] == null) continue; // kein weiterer Punkt
+                    if (idxB + 1 >= innerList.Count) continue; // kein weiterer Punkt
                     // der Schnittpunkt bzw. Null falls parallel
                     return IntersectLine(new Line2(innerList[idxB], innerList[idxB + 1]), thisLine, parallel);
                 }
@@ -191,6 +191,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             distance = source.distance;
             width = source.width;
             stepWidth = source.stepWidth;
+            pointCount = source.pointCount;
             // Stairs
             {
                 this.elements = null;
@@ -1234,7 +1235,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 if (iNearest >= 0) {
                     // Neighbours (index difference 0 or 1) keep the cut result; 1.99 compares the
                     // integer difference without float trouble.
-                    if (Util.Abs(iRows - iNearest) > 1.99 && dMinEndDist < dMinCutDist) {
+                    if ((iRows < 0 || Util.Abs(iRows - iNearest) > 1.99) && dMinEndDist < dMinCutDist) {
                         dDist = dNearestPos;
                         iRows = iNearest;
                         px.CopyValuesFrom(pNearest);
@@ -1285,13 +1286,18 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 // Sized CntSteps + 2 so that the end point, and the second point written from the
                 // first step, fit after one point per kept step.
                 points = new Vector2[iSteps + 2];
-                for (i = 0; i <= CntSteps; i++) {
+                for (i = 0; i < points.Length; i++) {
+                    points[i] = new Vector2();
                     // Marks slots as unset with 1e99; GetPolyHeight skips any segment whose x is
                     // above 1e29.
                     points[i].x = points[i].y = 1e99;
                 }
                 MJ[] stepLines = new MJ[iSteps + 2];
                 MJ[] offsetLines = new MJ[iSteps + 2];
+                for (i = 0; i < stepLines.Length; i++) {
+                    stepLines[i] = new MJ();
+                    offsetLines[i] = new MJ();
+                }
                 double[] heights = new double[iSteps + 2];
                 double dStart = 0.0;
                 double dEnd = 0.0;
@@ -1317,9 +1323,9 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                             if (iCount == 0) {
                                 dFirstX = stepLines[0].p1.x;
                                 dFirstY = stepLines[0].p1.y;
-                                // p2 of the first line is still unset here, so this takes its x
-                                // before dEnd is written on the next line.
-                                dFirstGoing = stepLines[0].p2.x - dFirstX;
+                                // p2 of the first line is still unset here, so the going is
+                                // taken from dEnd.
+                                dFirstGoing = dEnd - dFirstX;
                             }
                             stepLines[iCount].p2.x = dEnd;
                             stepLines[iCount].p2.y = (i + 1) * dRise;
@@ -1418,10 +1424,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                         iCount++;
                     }
                 }
-                // The last point is the end of the line before iCount, counted after the loop. It
+                // The last point is the end of the last offset line. It
                 // is pushed by dEndExtension along the direction of the last segment.
-                points[iCount].x = offsetLines[iCount - 1].p2.x;
-                points[iCount].y = offsetLines[iCount - 1].p2.y;
+                points[iCount].x = offsetLines[iLast - 1].p2.x;
+                points[iCount].y = offsetLines[iLast - 1].p2.y;
                 if (dEndExtension > 1e-8) {
                     dx = points[iCount].x - points[iCount - 1].x;
                     dy = points[iCount].y - points[iCount - 1].y;
