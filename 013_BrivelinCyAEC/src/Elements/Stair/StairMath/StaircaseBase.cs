@@ -394,7 +394,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							else if (middleLength < maxLength)
 							{
 								walkingLine.L(i + 2, ref endPos);
-								endPos += walkingLine.aby(i);
+								endPos += walkingLine.aby(i + 2);
 								step = 2;
 								// Joining continues as long as the element two ahead still
 								// qualifies and does not match the current one.
@@ -707,11 +707,11 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 								}
 							}
 							// Creates solids for the whole tree after each qualifying element.
-							// Solids of an earlier element are therefore added again with the next
-							// one.
+							// The list is refilled each time, so every solid appears once.
 							SolidObjCollection solidObjCollection = ncTree.CreateSolids();
 							if (solidObjCollection != null)
 							{
+								solidCollList = new SolidCollList();
 								foreach (SolidObj item in solidObjCollection)
 								{
 									solidCollList.Add(item.mCySolid);
@@ -1039,6 +1039,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			double arcRadius = halfWidth;
 			double arcAngle = step;
 			double centerY = halfHeight - arcRadius;
+			poly.Points.Add(new Vector2(halfWidth, centerY));
 			for (int l = 1; (long)l < segments; l++)
 			{
 				poly.Points.Add(new Vector2(arcRadius * Math.Cos(arcAngle), centerY + arcRadius * Math.Sin(arcAngle)));
@@ -1270,7 +1271,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					// are checked.
 					if (Util.Abs(mProps.AngleOnStarting) > 0.0017 && Util.Abs(mProps.AngleOnStarting - 90.0) > 0.0017)
 					{
-						double shift = (0.0 - distance) * Util.Tan(Util.RadiansToDegrees(mProps.AngleOnStarting));
+						double shift = (0.0 - distance) * Util.Tan(mProps.AngleOnStarting * Math.PI / 180.0);
 						double distanceTo = vector2List[0].GetDistanceTo(vector2List[1]);
 						if (Util.Abs(shift) > distanceTo)
 						{
@@ -1279,7 +1280,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					}
 					if (Util.Abs(mProps.AngleOnEnd) > 0.0017 && Util.Abs(mProps.AngleOnEnd - 90.0) > 0.0017)
 					{
-						double shift2 = (0.0 - distance) * Util.Tan(Util.RadiansToDegrees(mProps.AngleOnEnd));
+						double shift2 = (0.0 - distance) * Util.Tan(mProps.AngleOnEnd * Math.PI / 180.0);
 						int lastIndex = vector2List.Count - 1;
 						double distanceTo2 = vector2List[lastIndex].GetDistanceTo(vector2List[lastIndex - 1]);
 						if (Util.Abs(shift2) > distanceTo2)
