@@ -379,7 +379,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             if (distance <= item.w)
             {
               double weight = (item.w - distance) / item.w;
-              this.grid.heights[indexX, indexY] += (item.z - topLevel) * TerrainMath.LagrangeInterpolate(vector2Array, weight / 2.0);
+              this.grid.heights[indexX, indexY] += item.z * TerrainMath.LagrangeInterpolate(vector2Array, weight / 2.0);
               ++this.grid.heightCounts[indexX, indexY];
             }
           }
@@ -422,7 +422,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             if (distance <= item.w)
             {
               double weight = (item.w - distance) / item.w;
-              this.grid.addedHeights[indexX, indexY] += (item.z - topLevel) * TerrainMath.LagrangeInterpolate(vector2Array, weight / 2.0);
+              this.grid.addedHeights[indexX, indexY] += item.z * TerrainMath.LagrangeInterpolate(vector2Array, weight / 2.0);
               ++this.grid.addedCounts[indexX, indexY];
             }
           }
@@ -590,6 +590,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
       int visuMaterialIndex = this.TerrainProps.TopMaterial.VisuMaterialIndex;
       // The texture transforms are stored in ascending material-index order, because
       // ApplyTextureTransforms looks them up by SolidMaterialIndex.
+      this.textureTransforms.Clear();
       if (materialIndex < visuMaterialIndex)
       {
         this.textureTransforms.Add(this.TerrainProps.TextureTransformBase);
@@ -1019,7 +1020,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
       {
         double num1 = (x - this.offsetX) / this.sizeX * this.countX;
         double num2 = (y - this.offsetY) / this.sizeY * this.countY;
-        if (num1 < 0.0 || num1 > this.sizeX || (num2 < 0.0 || num2 > this.sizeY))
+        if (num1 < 0.0 || num1 > this.countX || (num2 < 0.0 || num2 > this.countY))
           return this.offsetZ;
         int index1 = (int) num1;
         int index2 = (int) num2;
