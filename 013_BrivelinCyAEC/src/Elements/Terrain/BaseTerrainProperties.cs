@@ -257,8 +257,13 @@ namespace Brivelin.CyAEC.Elements.Terrain
 				{
 					mat = AECManager.MaterialDatabase.CreateMaterial(AECManager.MaterialDatabase.GetDefaultMaterialName("BaseMaterial"), false, true);
 				}
-				// The materials are appended without clearing first, so calling this again on the
-				// same object adds entries after any existing ones.
+				// Any existing materials are disposed and cleared first, so the base and top
+				// materials always land at indices 0 and 1.
+				if (materials.Count > 0)
+				{
+					materials.DisposeVisuMaterials();
+					materials.Clear();
+				}
 				int retVal1 = materials.Add(mat);
 
 				mat = AECManager.UserMaterials[UniqueTypeDescription, 0, 1];
@@ -803,7 +808,9 @@ namespace Brivelin.CyAEC.Elements.Terrain
 
 			if (translation.Length > 1e-05)
 			{
-				AECManager.GetEnvironment(Document).Terrain.TerrainObject.Rebuild(false);
+				BEnvironment environment = AECManager.GetEnvironment(Document);
+				if (environment != null)
+					environment.Terrain.TerrainObject.Rebuild(false);
 			}
 		}
 
