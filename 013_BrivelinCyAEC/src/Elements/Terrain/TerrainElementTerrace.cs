@@ -59,7 +59,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		/// </summary>
 		public TerrainElementTerrace(TerrainElementTerrace source) : base(source)
 		{
-			this.outerPoly			= new Poly3(source.outerPoly);
+			this.outerPoly			= source.outerPoly == null ? null : new Poly3(source.outerPoly);
 			this.Props.Material.UpdateVisuMaterials(this.visualizationMaterials);
 		}
 
@@ -109,7 +109,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			{
 				// The closed outline is moved into plan coordinates by the element's
 				// transformation before it is inserted as a floor object in the top view.
-				Poly2 tmpPoly	= new Poly2(this.outerPoly);
+				Poly2 tmpPoly	= new Poly2(this.ElementPolygon);
 				tmpPoly.Closed	= true;
 				tmpPoly.Transform(this.transformation.Matrix);
 
