@@ -93,7 +93,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			{
 				// The outline is held in local coordinates. The top view gets a closed copy placed
 				// by the element's transformation matrix, and outerPoly itself is left unchanged.
-				Poly2 poly2D = new Poly2( outerPoly );
+				Poly2 poly2D = new Poly2( ElementPolygon );
 				poly2D.Closed = true;
 				poly2D.Transform( transformation.Matrix );
 				viewMan.InsertPoly2( this, poly2D, Props.LineProps, Props.FillProps, V2DObjectBehaviorFlags.HasDimensions|V2DObjectBehaviorFlags.IsDynamic|V2DObjectBehaviorFlags.IsSnappable );
@@ -158,9 +158,9 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			{
 				switch( eventArgs.EventArgs.Reason )
 				{
-					// Applying data only updates the existing visualization and leaves outerPoly
-					// as it was.
+					// Applying data rebuilds outerPoly and updates the existing visualization.
 					case DialogChangeReason.ApplyData:
+						BuildOuterPoly();
 						UpdateVisualizationObject();
 						break;
 
@@ -229,6 +229,13 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			TerrainElementWaterProperties properties = Props;
 			// Without properties the method returns early, so outerPoly keeps its previous value,
 			// which may be null.
+			if( properties == null ) return;
+			BuildOuterPoly();
+		}
+
+		private void BuildOuterPoly()
+		{
+			TerrainElementWaterProperties properties = Props;
 			if( properties == null ) return;
 			if( Props.Style == TerrainElementWater.Style.Lake )
 			{
