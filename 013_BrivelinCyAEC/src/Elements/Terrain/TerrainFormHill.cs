@@ -333,8 +333,8 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			this.heightPoints = new Vertex3List(segments * segments);
 
 			// now iterate all dimensions at fixed unit size
-			double delta_x = props.Rect.Width / segments;
-			double delta_y = props.Rect.Height / segments;
+			double delta_x = props.Rect.Width / (segments - 1);
+			double delta_y = props.Rect.Height / (segments - 1);
 
 			for (int x = 0; x < segments; ++x)
 			{
