@@ -404,11 +404,11 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			this.heightPoints = new Vertex3List (segments * segments);
 
 			#region Compute the rough Terrain
-			// The step divides by segments while t divides by segments-1. So the last column lies
-			// one step short of the right and top edges. For example, a width of 6 with 13
-			// segments gives a step of about 0.46, and the last x is left + 5.54.
-			double hStep = myProps.Rect.Width / (double) segments;
-			double vStep = myProps.Rect.Height / (double) segments;
+			// The step divides by segments-1, like t. So the last column lies on the right and
+			// top edges. For example, a width of 6 with 13 segments gives a step of 0.5, and the
+			// last x is left + 6.
+			double hStep = myProps.Rect.Width / (double) (segments - 1);
+			double vStep = myProps.Rect.Height / (double) (segments - 1);
 			for (int x = 0; x < segments; x++)
 			{
 				for (int y = 0; y < segments; y++)
