@@ -60,7 +60,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
         {
             this.height = 1;
             // The default is a 6 by 6 square centred on the origin.
-            this.rect = new Rect2(-3, 3, 6, 6);
+            this.rect = new Rect2(-3, -3, 6, 6);
             // The constructor default is 13 segments, but ReadDefaults falls back to 12 when no
             // option is stored.
             this.segments = 13;
