@@ -340,10 +340,10 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			heightPoints = new Vertex3List(segments*segments);
 			double startX = localProps.Rect.leftBottom.x;
 			double startY = localProps.Rect.leftBottom.y;
-			// The step is the size divided by segments. With a width of 6 and 20 segments, points
-			// sit every 0.3, from startX to startX+5.7.
-			double sx = localProps.Rect.Width/segments;
-			double sy = localProps.Rect.Height/segments;
+			// The step is the size divided by segments-1. With a width of 6 and 21 segments, points
+			// sit every 0.3, from startX to startX+6.
+			double sx = localProps.Rect.Width/(segments - 1);
+			double sy = localProps.Rect.Height/(segments - 1);
 			for (int i = 0; i < segments; i++)
 			{
 				for (int j = 0; j < segments; j++)
