@@ -55,7 +55,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			height = 1;
 			// The default is a 6 x 6 patch centred on the origin, subdivided into 20 segments per
 			// side.
-			rect = new Rect2 (-3, 3, 6, 6);
+			rect = new Rect2 (-3, -3, 6, 6);
 			segments = 20;
 			// A direction of (1,0) selects the rising half of the profile along x.
 			direction = new Vector2(1, 0);
