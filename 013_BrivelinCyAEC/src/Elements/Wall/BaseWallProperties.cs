@@ -1110,8 +1110,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 					return;
 				}
 
-	        	relatedWallSide = 0;
-	        
 				if (relatedWallSide == 0 ||
 						relatedWallSide == 2)
 				{
