@@ -115,11 +115,12 @@ namespace Brivelin.CyAEC.Elements.Wall {
     protected override void OnCurrentObjectChanged() {
       base.OnCurrentObjectChanged();
       // On a new wall in WallSide mode the segment is searched again; on the same wall it is still
-      // searched, because the cursor may have moved to another side. wallSegment is never cleared
-      // here, so it can outlive the wall it came from.
+      // searched, because the cursor may have moved to another side. wallSegment is cleared
+      // together with the wall when no wall is detected.
       BaseWall w = currentObject as BaseWall;
       if (w == null) {
         this.wall = null;
+        this.wallSegment = null;
       } else {
         if (w != this.wall) {
           if (this.type == ChooseType.WallSide) {
