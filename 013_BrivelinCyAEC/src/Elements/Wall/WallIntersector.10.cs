@@ -263,6 +263,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         // outline stays closed.
                         wall.WallSides[3].Segments.Clear();
                         WallSegment segment = new WallSegment(wall.WallSides[3], wall.TopViewEdges[3], wall.TopViewEdges[0]);
+                        wall.WallSides[3].Segments.Add(segment);
                         AdjustWall(segmentR, segment);
                         AdjustWall(segment, segmentL);
                     }
@@ -307,6 +308,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         // left-face to cap to right-face.
                         wall.WallSides[1].Segments.Clear();
                         WallSegment segment = new WallSegment(wall.WallSides[1], wall.TopViewEdges[1], wall.TopViewEdges[2]);
+                        wall.WallSides[1].Segments.Add(segment);
                         AdjustWall(segmentL, segment);
                         AdjustWall(segment, segmentR);
                     }
@@ -575,13 +577,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                         if (segmentOfLeft != segmentOfRight)
                         {
                             // The merged segment keeps the lower material id. The higher one is
-                            // removed from the wall when the two ids differ.
+                            // removed from the wall when the two ids differ and the merge is made.
                             matID0 = Util.Max(segmentOfLeft.MatID, segmentOfRight.MatID);
                             matID1 = Util.Min(segmentOfLeft.MatID, segmentOfRight.MatID);
-                            if (matID0 != matID1)
-                            {
-                                wall.RemoveMaterial(matID0);
-                            }
                         }
 
                         WallSegment segment = new WallSegment(wall.WallSides[i], segmentOfLeft.p1, segmentOfRight.p2, matID1);
@@ -597,6 +595,10 @@ namespace Brivelin.CyAEC.Elements.Wall
                             AdjustWall(previous, segment);
                             wall.WallSides[i].Segments.Clear();
                             wall.WallSides[i].Segments.Add(segment);
+                            if (matID0 != matID1)
+                            {
+                                wall.RemoveMaterial(matID0);
+                            }
                         }
                     }
                 }
