@@ -374,9 +374,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                 //so far, the two walls at the beginning cross inside L.
                 //we need to check if they also intersect outside L
                 Brivelin.CyMath.Vector2 interps = res.IntersectionPoint;
-                // The follow-up test repeats the same edge pair that opened this pass, so its
-                // result matches the opening AIntersectBSegmentRange hit and returns Between.
-                res = Brivelin.CyMath.Geo2D.Intersection2.IntersectionTwoLines(L.TopViewEdgesIntersected[2], L.TopViewEdgesIntersected[3], M.TopViewEdgesIntersected[2], M.TopViewEdgesIntersected[3]);
+                // The follow-up test uses M's other edge, 0-1, against the same L edge 2-3.
+                res = Brivelin.CyMath.Geo2D.Intersection2.IntersectionTwoLines(L.TopViewEdgesIntersected[2], L.TopViewEdgesIntersected[3], M.TopViewEdgesIntersected[0], M.TopViewEdgesIntersected[1]);
 
                 if (res.Hit)
                 {
