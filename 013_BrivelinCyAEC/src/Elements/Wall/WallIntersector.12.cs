@@ -61,13 +61,13 @@ namespace Brivelin.CyAEC.Elements.Wall
                     switch (secondLocation)
                     {
                         case IntersectionLocation.Beginning:
-                            // In this branch firstWall is tested with corners 0 and 3 and
-                            // secondWall with corners 1 and 2.
-                            if (firstWall.TopViewEdgesIntersected[0].OnLineSegment(looseEnd.p1, looseEnd.p2, false) ||
-                                firstWall.TopViewEdgesIntersected[3].OnLineSegment(looseEnd.p1, looseEnd.p2, false))
+                            // In this branch firstWall is tested with corners 1 and 2 and
+                            // secondWall with corners 0 and 3.
+                            if (firstWall.TopViewEdgesIntersected[1].OnLineSegment(looseEnd.p1, looseEnd.p2, false) ||
+                                firstWall.TopViewEdgesIntersected[2].OnLineSegment(looseEnd.p1, looseEnd.p2, false))
                             {
-                                if (secondWall.TopViewEdgesIntersected[1].OnLineSegment(looseEnd.p1, looseEnd.p2, false) ||
-                                    secondWall.TopViewEdgesIntersected[2].OnLineSegment(looseEnd.p1, looseEnd.p2, false))
+                                if (secondWall.TopViewEdgesIntersected[0].OnLineSegment(looseEnd.p1, looseEnd.p2, false) ||
+                                    secondWall.TopViewEdgesIntersected[3].OnLineSegment(looseEnd.p1, looseEnd.p2, false))
                                 {
                                     intersected = true;
                                 }
