@@ -308,7 +308,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                                 added = true;
                                             }
                                             s2 = GetSegment(b1, 2, false);
-                                            s4 = GetSegment(b1, 2, true);
+                                            s4 = GetSegment(b1, 0, true);
                                             // s0 now starts at b1's side 2 corner and s1 ends at
                                             // b1's side 0 corner, which leaves the span covered by
                                             // b1 open.
