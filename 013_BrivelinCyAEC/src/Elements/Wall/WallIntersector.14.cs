@@ -243,9 +243,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 }
                                 else if (pivot.OnLineSegment(P.TopViewEdgesIntersected[TopViewEdgeNameList.BottomRight], P.TopViewEdgesIntersected[TopViewEdgeNameList.BottomLeft]))
                                 {
-                                    // The result of this perpendicular adjustment is not returned.
-                                    // Control goes on to the right-side split below, which still
-                                    // runs whether or not this relinking happened.
+                                    // Once this perpendicular adjustment has relinked the segments,
+                                    // the method returns and the right-side split below is skipped.
                                     if (LDirection.NearEqual(PDirection.PerpendicularedRight()))
                                     {
                                         PSide0Bottom = GetWallSegment(P, TopViewEdgeNameList.Bottom, false);
@@ -256,10 +255,11 @@ namespace Brivelin.CyAEC.Elements.Wall
                                             LSide0Bottom.p1.CopyValuesFrom(PSide0Bottom.p2);
                                             LinksSegments(PSide0Bottom, LSide0Bottom);
                                             LinksSegments(LSide2Top, PSide1Right);
+                                            return true;
                                         }
                                     }
-                                    // Same as above: this adjustment does not return, and the
-                                    // split that follows is still attempted.
+                                    // Same as above: once this adjustment has relinked, the
+                                    // method returns without the split that follows.
                                     if (LDirection.NearEqual(PDirection.Perpendiculared()))
                                     {
                                         PSide2Top = GetWallSegment(P, TopViewEdgeNameList.Top, true);
@@ -272,6 +272,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                                 LSide2Top.p2.CopyValuesFrom(PSide2Top.p1);
                                                 LinksSegments(PSide1Right, LSide0Bottom);
                                                 LinksSegments(LSide2Top,PSide2Top);
+                                                return true;
                                             }
                                         }
                                     }
@@ -486,7 +487,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 {
                                     if (LDirection.NearEqual(PDirection.Perpendiculared()))
                                     {
-                                        PSide0Bottom = GetWallSegment(P, TopViewEdgeNameList.Bottom, true);
+                                        PSide0Bottom = GetWallSegment(P, TopViewEdgeNameList.Bottom, false);
                                         PSide1Right = GetWallSegment(P, TopViewEdgeNameList.Right, true);
                                         if (PSide0Bottom != null && PSide1Right != null)
                                         {
@@ -545,8 +546,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 }
             }
             // This is reached when no corner, face or segment of P contains the pivot, or when a
-            // required side segment is missing. Earlier endpoint moves made in the non-returning
-            // perpendicular branches are not undone.
+            // required side segment is missing. No endpoint has been moved when it is reached.
             return false;
         }
     }
