@@ -585,11 +585,11 @@ namespace Brivelin.CyAEC.Elements.Wall
                                     wall1.WallSides[(int)TopViewPolygon.P2].Segments.Clear();
                                     // intersect left sides
                                     line0e = CreateLine(wall0, (int)TopViewPolygon.P3, false);
-                                    line1s = CreateLine(wall1, (int)TopViewPolygon.P1, true);
-                                    bool bResult5 = UpdateLine(line0e, line1s, line0e.p2);
+                                    line1e = CreateLine(wall1, (int)TopViewPolygon.P3, true);
+                                    bool bResult5 = UpdateLine(line0e, line1e, line0e.p2);
                                     // intersect right sides
                                     left = CreateLine(wall0, (int)TopViewPolygon.P4, true);
-                                    line1s = CreateLine(wall1, (int)TopViewPolygon.P1, true);
+                                    line1s = CreateLine(wall1, (int)TopViewPolygon.P1, false);
                                     bool bResult6 = UpdateLine(line1s, left, line1s.p2);
                                     return true;
                                 }
@@ -764,7 +764,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                     bool bResult6 = UpdateLine(line1s, line0e, line1s.p2);
                                     return true;
                                 }
-                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, hq))
+                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, hq))
                                 {
                                     wall1.WallSides[(int)TopViewPolygon.P2].Segments.Clear();
                                     // intersect left sides
@@ -772,7 +772,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                     line1e = CreateLine(wall1, (int)TopViewPolygon.P3, true);
                                     bool bResult5 = UpdateLine(right, line1e, line1e.p1);
                                     // intersect right sides
-                                    line0e = CreateLine(wall0, (int)TopViewPolygon.P3, false);
+                                    line0e = CreateLine(wall0, (int)TopViewPolygon.P3, true);
                                     line1s = CreateLine(wall1, (int)TopViewPolygon.P1, false);
                                     bool bResult6 = UpdateLine(line1s, line0e, line1s.p2);
                                     return true;
