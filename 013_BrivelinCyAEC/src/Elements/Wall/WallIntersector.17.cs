@@ -696,8 +696,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 							}
 							else
 							{
-								bool blA = SplitSegment(awallSegmentA1, wallSegmentB1_2, p2);
-								bool blB = SplitSegment(wallSegmentB1_1, awallSegmentA2, p1);
+								bool blA = SplitSegment(awallSegmentA2, wallSegmentB1_2, p2);
+								bool blB = SplitSegment(wallSegmentB1_1, awallSegmentA1, p1);
 							}
 							return true;
 						}
@@ -723,8 +723,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 							}
 							else
 							{
-								bool blA = SplitSegment(wallSegmentB2_1, wallSegmentB1_2, p2);
-								bool blB = SplitSegment(wallSegmentB1_1, wallSegmentB2_2, p1);
+								bool blA = SplitSegment(wallSegmentB2_2, wallSegmentB1_2, p2);
+								bool blB = SplitSegment(wallSegmentB1_1, wallSegmentB2_1, p1);
 							}
 							return true;
 						}
