@@ -666,8 +666,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 			Vector2 vec2 = _seg2.p2.SubtractNormalized(_seg1.p1);
 
 			// For collinear segments, seg1's end is snapped onto seg2's start, and the two are
-			// chained directly, with no end cap.
-			if (vec1.NearEqual(vec2, hq) || vec1.NearEqual(vec1.Inverted(), hq))
+			// chained directly, with no end cap. vec2 runs from seg1's start to seg2's end, so
+			// this asks whether seg2 ends on seg1's line, not merely whether it is parallel.
+			if (vec1.NearEqual(vec2, hq) || vec1.NearEqual(vec2.Inverted(), hq))
 			{
 				_seg1.p2.CopyValuesFrom(_seg2.p1);
 				WallIntersector.ConnectSegments(_seg1, _seg2);
