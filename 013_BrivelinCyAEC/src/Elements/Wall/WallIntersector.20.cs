@@ -306,10 +306,10 @@ namespace Brivelin.CyAEC.Elements.Wall
                     {
                         case IntersectionLocation.Beginning:
                             boundary = abm(wall, 2, false);
-                            // No left-side test is made here. Side 2 is tried only when side 0
-                            // finds nothing.
+                            // Side 2 is tried when side 0 finds nothing or the boundary end lies
+                            // to its left.
                             otherLine = L(other, 0, boundary);
-                            if (otherLine == null)
+                            if (otherLine == null || otherLine.OnLeftSide(boundary.p2))
                             {
                                 otherLine = L(other, 2, boundary);
                             }
