@@ -475,7 +475,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                     // Partners without segments on either outer side cannot be trimmed, so they
                     // are left out of the group.
-                    if (0 == baseWall2.WallSides[0].Segments.Count ||
+                    if (null == baseWall2 || 0 == baseWall2.WallSides[0].Segments.Count ||
                         0 == baseWall2.WallSides[2].Segments.Count)
                     {
                         continue;
