@@ -554,8 +554,8 @@ namespace Brivelin.CyAEC.Elements.Wall
             #region Remove overlapping wallsegments
             foreach (BaseWall w1 in wallList)
             {
-                // These flags are set per outer wall and never reset for the inner loops. Once
-                // both are true, each later segment checked for that wall is removed as well.
+                // These flags are declared per outer wall and reset for each segment checked, so
+                // a segment is removed only when both of its own tests are true.
                 bool bIsPointInside = false;
                 bool bIsPointInside2 = false;
 
@@ -569,6 +569,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                         WallSegmentList removalList = new WallSegmentList();
                         foreach (WallSegment ws in w1.WallSides[k].Segments)
                         {
+                            bIsPointInside = false;
+                            bIsPointInside2 = false;
+
                             if (w2.TopViewEdges.IsPointInside(ws.p1, true, true)
                                 && w2.TopViewEdges.IsPointInside(ws.p2, true, true))
                                 bIsPointInside = true;
@@ -809,6 +812,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             bool bDivided = false;
             bool bCornerInside = false;
             bool bCornerInside2 = false;
+            int dividedCount = 0;
             foreach (WallSegment s in lf)
             {
                 bCornerInside = false;
@@ -835,15 +839,17 @@ namespace Brivelin.CyAEC.Elements.Wall
                     {
                         s.Divided = true;
                         bDivided = true;
+                        dividedCount++;
                     }
                     else
                     {
                         // A segment on a side other than the front or rear is removed only when
                         // others remain, so the list never becomes empty this way.
-                        if (lf.Count > 1)
+                        if (lf.Count - dividedCount > 1)
                         {
                             s.Divided = true;
                             bDivided = true;
+                            dividedCount++;
                         }
                     }
                 }
