@@ -39,9 +39,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 				// and 2, or on corner 1 itself.
 				if (sideStart.p1.OnLineSegment(other.TopViewEdgesIntersected[1], other.TopViewEdgesIntersected[2], hq) || sideStart.p1.NearEqual(other.TopViewEdgesIntersected[1], hq))
 				{
-					// Skips the case where the side already ends at, or starts on, corner 1.
+					// Skips the case where the side already ends at corner 1 or starts on corner 2.
 					// Joining there would make a zero-length corner.
-					if (!(sideStart.p2.NearEqual(other.TopViewEdgesIntersected[1], hq) | sideStart.p1.NearEqual(other.TopViewEdgesIntersected[1], hq)))
+					if (!(sideStart.p2.NearEqual(other.TopViewEdgesIntersected[1], hq) | sideStart.p1.NearEqual(other.TopViewEdgesIntersected[2], hq)))
 					{
 						WallSegment otherSide0Last = abm(other, 0, false);
 						WallSegment otherSide2First = abm(other, 2, true);
@@ -381,10 +381,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 										other.WallSides[3].Segments.Clear();
 										break;
 									}
-									// On side 2, side 2's first segment is tested again as the
-									// edge and side 0's last segment is the fallback, unlike the
-									// start branch below.
-									WallSegment backEdge = abm(other, 2, true);
+									// On side 2, side 0's first and last segments serve as end
+									// edges, as in the finish branch below.
+									WallSegment backEdge = abm(other, 0, true);
 									crossIntersection = Intersection2.IntersectionTwoLines(oppositeEnd.p1, oppositeEnd.p2, backEdge.p1, backEdge.p2);
 									if (!crossIntersection.Hit || crossIntersection.Type != Intersection2.LineIntersectionType.CrossIntersection)
 									{
@@ -722,7 +721,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						intersection = Intersection2.IntersectionTwoLines(wallSide2.p1, wallSide2.p2, otherSide0.p1, otherSide0.p2);
 						wallSide2.p2.CopyValuesFrom(intersection.IntersectionPoint);
 						otherSide0.p1.CopyValuesFrom(intersection.IntersectionPoint);
-						L(otherSide0, wallSide2);
+						L(wallSide2, otherSide0);
 						wall.WallSides[3].Segments.Clear();
 						other.WallSides[3].Segments.Clear();
 						return true;
@@ -742,9 +741,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 						intersection = Intersection2.IntersectionTwoLines(wallSide2.p1, wallSide2.p2, otherSide2.p1, otherSide2.p2);
 						wallSide2.p2.CopyValuesFrom(intersection.IntersectionPoint);
 						otherSide2.p1.CopyValuesFrom(intersection.IntersectionPoint);
-						// This links wallSide2 to otherSide0, not to otherSide2, the segment just
-						// trimmed.
-						L(wallSide2, otherSide0);
+						// This links wallSide2 to otherSide2, the segment just trimmed.
+						L(wallSide2, otherSide2);
 						wall.WallSides[3].Segments.Clear();
 						other.WallSides[1].Segments.Clear();
 						return true;
