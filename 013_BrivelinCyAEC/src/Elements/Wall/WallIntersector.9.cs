@@ -119,8 +119,13 @@ namespace Brivelin.CyAEC.Elements.Wall
                 }
             }
 
-            // Same joint with the roles swapped. The out values are overwritten, but the segment
-            // variables keep whatever the first attempt left in them when a case does not match.
+            // Same joint with the roles swapped. The out values are overwritten, and the segment
+            // variables are cleared so a case that does not match leaves them null.
+            wSeg1 = null;
+            wSeg2 = null;
+            wSeg3 = null;
+            wSeg4 = null;
+
             if (SpecialWallIntersections(w2, w1, out side1, out side2))
             {
                 switch (side1)
@@ -526,17 +531,17 @@ namespace Brivelin.CyAEC.Elements.Wall
             if (w.WallSides[1].Segments.Count > 0)
             {
                 // If the end face 1 segment does not reach the corners, its ends are inserted
-                // after corner 1. p1 goes in first, then p2 is inserted in front of it at index 2,
-                // so the order becomes corner1, p2, p1, corner2.
+                // after corner 1. p2 goes in first, then p1 is inserted in front of it at index 2,
+                // so the order becomes corner1, p1, p2, corner2.
                 WallSegment wSeg1 = GetWallSegment(w, 1, true);
-                if (!wSeg1.p1.NearEqual(w.TopViewEdgesIntersected[1]))
-                {
-                    w.InnerPoly.Points.Insert(2, new Vector2(wSeg1.p1));
-                }
-
                 if (!wSeg1.p2.NearEqual(w.TopViewEdgesIntersected[2]))
                 {
                     w.InnerPoly.Points.Insert(2, new Vector2(wSeg1.p2));
+                }
+
+                if (!wSeg1.p1.NearEqual(w.TopViewEdgesIntersected[1]))
+                {
+                    w.InnerPoly.Points.Insert(2, new Vector2(wSeg1.p1));
                 }
             }
 
@@ -566,14 +571,14 @@ namespace Brivelin.CyAEC.Elements.Wall
                     if (subWall.WallSides[1].Segments.Count > 0)
                     {
                         WallSegment wSeg1 = GetWallSegment(subWall, 1, true);
-                        if (!wSeg1.p1.NearEqual(subWall.TopViewEdgesIntersected[1]))
-                        {
-                            subWall.InnerPoly.Points.Insert(2, new Vector2(wSeg1.p1));
-                        }
-
                         if (!wSeg1.p2.NearEqual(subWall.TopViewEdgesIntersected[2]))
                         {
                             subWall.InnerPoly.Points.Insert(2, new Vector2(wSeg1.p2));
+                        }
+
+                        if (!wSeg1.p1.NearEqual(subWall.TopViewEdgesIntersected[1]))
+                        {
+                            subWall.InnerPoly.Points.Insert(2, new Vector2(wSeg1.p1));
                         }
                     }
 
