@@ -195,13 +195,12 @@ namespace Brivelin.CyAEC.Elements.Wall
 						if (edge.Length.NearZero())
 							continue;
 						// Here only the centre start is moved, to the foot of the perpendicular on
-						// the neighbour's edge, and Reset rebuilds the outline from it. Any hit is
-						// accepted at this point, while the other corner cases below require a
-						// Normal intersection.
+						// the neighbour's edge, and Reset rebuilds the outline from it. As in the
+						// other corner cases below, only a Normal intersection is accepted.
 						if (wall.TopViewEdges[0].OnLineSegment(edge.p1,edge.p2 , hq))
 						{
 							Intersection2.LineIntersectionResult result = Intersection2.IntersectionTwoLines(wall.TopViewEdges[0] , wall.TopViewEdges[1] , edge.p1 , edge.p2);
-							if (result.Hit)
+							if (result.Hit && result.Type == Intersection2.LineIntersectionType.Normal)
 							{
 								Vector2 perpendicularPoint = edge.PerpendicularPoint(centerStart);
 								if (perpendicularPoint != null)
