@@ -389,6 +389,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						if ((firstWall.TopViewEdgesIntersected[0].NearEqual(secondWall.TopViewEdgesIntersected[3]) && firstWall.TopViewEdgesIntersected[1].NearEqual(secondWall.TopViewEdgesIntersected[0])) || (firstWall.TopViewEdgesIntersected[2].NearEqual(secondWall.TopViewEdgesIntersected[0]) && firstWall.TopViewEdgesIntersected[3].NearEqual(secondWall.TopViewEdgesIntersected[3])))
 						{
 							firstSide3 = WallIntersector.M(firstWall, 3, true);
+							secondSide2 = WallIntersector.M(secondWall, 2, false);
 							WallIntersector.M(secondSide2, firstSide3, firstSide3.p1);
 							firstSide1 = WallIntersector.M(firstWall, 1, false);
 							secondSide0 = WallIntersector.M(secondWall, 0, true);
@@ -612,13 +613,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 				if (firstSide0 == null)
 				{
 					firstSide0 = WallIntersector.M(firstWall, 0, false);
-					firstCreated = false;
+					firstCreated = true;
 				}
 				secondSide0 = WallIntersector.abm(secondWall, 0, true);
 				if (secondSide0 == null)
 				{
 					secondSide0 = WallIntersector.M(secondWall, 0, true);
-					secondCreated = false;
+					secondCreated = true;
 				}
 				// The argument order passed to M decides which segment is given first. It differs
 				// between the two side pairs and between cases, so keep it when copying a block.
@@ -699,13 +700,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 				if (firstSide0 == null)
 				{
 					firstSide0 = WallIntersector.M(firstWall, 0, false);
-					firstCreated = false;
+					firstCreated = true;
 				}
 				secondSide2 = WallIntersector.abm(secondWall, 2, true);
 				if (secondSide2 == null)
 				{
 					secondSide2 = WallIntersector.M(secondWall, 2, true);
-					secondCreated = false;
+					secondCreated = true;
 				}
 				intersection = Intersection2.IntersectionTwoLines(firstSide0, secondSide2);
 				if (intersection.Hit)
@@ -726,13 +727,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 				if (firstSide2 == null)
 				{
 					firstSide2 = WallIntersector.M(firstWall, 2, true);
-					firstCreated = false;
+					firstCreated = true;
 				}
 				secondSide0 = WallIntersector.abm(secondWall, 0, false);
 				if (secondSide0 == null)
 				{
 					secondSide0 = WallIntersector.M(secondWall, 0, false);
-					secondCreated = false;
+					secondCreated = true;
 				}
 				intersection = Intersection2.IntersectionTwoLines(firstSide2, secondSide0);
 				if (intersection.Hit)
