@@ -1071,6 +1071,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 					}
 				}
 			}
+			FindTouchingCorners((BaseWall)walls[first], (BaseWall)walls[second], ref num, ref num2, ref collinear);
 		}
 
 		/// <summary>
