@@ -296,9 +296,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 			else if (infoLeft != null && infoRight != null)
 			{
 				double mitreWidthLeft = infoLeft.GetMitreLength(depth, parentDepth);
-				// The left axis shift is negated here but not in the single-left branch, so the
-				// two branches give different left ends for the same mitre.
-				double mitreAddLeft = -infoLeft.MitreAxisLength;
+				// The left axis shift is used as in the single-left branch, so both branches give
+				// the same left end for the same mitre.
+				double mitreAddLeft = infoLeft.MitreAxisLength;
 				double mitreWidthRight = infoRight.GetMitreLength(depth, parentDepth);
 				double mitreAddRight = infoRight.MitreAxisLength;
 
