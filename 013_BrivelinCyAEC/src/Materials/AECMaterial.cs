@@ -573,13 +573,13 @@ namespace Brivelin.CyAEC.Materials
 			// read custom settings
 			CyDialogDefaultsEventArgs args = new CyDialogDefaultsEventArgs();
 			args.ConfigCategory = configCategory.Categories[YL.YL.L(9367213)];
-			if (args.ConfigCategory != null)
-				success = this.fillProperties.ReadDefaults(args); // ReadDefaults(CyDialogDefaultsEventArgs)
+			if (args.ConfigCategory != null && !this.fillProperties.ReadDefaults(args)) // ReadDefaults(CyDialogDefaultsEventArgs)
+				success = false;
 			
 			args = new CyDialogDefaultsEventArgs();
 			args.ConfigCategory = configCategory.Categories[YL.YL.L(9367419)];
-			if (args.ConfigCategory != null)
-				success = this.fillSchematicRep.ReadDefaults(args); // ReadDefaults(CyDialogDefaultsEventArgs)
+			if (args.ConfigCategory != null && !this.fillSchematicRep.ReadDefaults(args)) // ReadDefaults(CyDialogDefaultsEventArgs)
+				success = false;
 			
 			return success;
 		} // ReadFromConfig(CyConfigCategory)
@@ -609,15 +609,15 @@ namespace Brivelin.CyAEC.Materials
 			{
 				CyDialogDefaultsEventArgs args = new CyDialogDefaultsEventArgs();
 				args.ConfigCategory = configCategory.Categories[YL.YL.L(9367213), true];
-				if (args.ConfigCategory != null)
-					success = this.fillProperties.WriteDefaults(args); // WriteDefaults(CyDialogDefaultsEventArgs)
+				if (args.ConfigCategory != null && !this.fillProperties.WriteDefaults(args)) // WriteDefaults(CyDialogDefaultsEventArgs)
+					success = false;
 			}
             if (this.fillSchematicRep != FillProperties.Default)
             {
 				CyDialogDefaultsEventArgs args = new CyDialogDefaultsEventArgs();
 				args.ConfigCategory = configCategory.Categories[YL.YL.L(9367419), true];
-				if (args.ConfigCategory != null)
-					success = this.fillSchematicRep.WriteDefaults(args); // WriteDefaults(CyDialogDefaultsEventArgs)
+				if (args.ConfigCategory != null && !this.fillSchematicRep.WriteDefaults(args)) // WriteDefaults(CyDialogDefaultsEventArgs)
+					success = false;
             }
 
 		    return success;
@@ -651,6 +651,7 @@ namespace Brivelin.CyAEC.Materials
 		{
 			DisposeVisuMaterial();
 			visuMaterial = SceneManager.CreateBaseMaterial();
+			visuMaterial.LockDispose = true;
 		}
 
 		/// <summary>Collects all visual items of this material (visu materials + textures).</summary>
@@ -769,8 +770,8 @@ namespace Brivelin.CyAEC.Materials
 		/// <returns>A hash code for the current material.</returns>
 		public override int GetHashCode()
 		{
-			return materialGuid.GetHashCode() ^ materialData.GetHashCode() ^ fillProperties.GetHashCode()
-				^ (visuMaterial == null ? 0 : visuMaterial.GetHashCode());
+			return materialGuid.GetHashCode() ^ materialData.GetHashCode()
+				^ (visuMaterial == null ? 0 : visuMaterial.GUID.GetHashCode());
 		} // GetHashCode()
 		#endregion implementation
 
