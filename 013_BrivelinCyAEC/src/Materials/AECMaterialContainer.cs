@@ -334,6 +334,8 @@ namespace Brivelin.CyAEC.Materials
 			}
 			catch (Exception e)
 			{
+				if(stream != null)
+					stream.Close();
 				Logging.Log(this, "CyAEC", e.ToString(), LoggingType.Error);
 			}
 		}
@@ -435,6 +437,8 @@ namespace Brivelin.CyAEC.Materials
 			}
 			catch (Exception e)
 			{
+				if(stream != null)
+					stream.Close();
 				Logging.Log(this, "AEC Materials", e.ToString(), LoggingType.Error);
 			}
 		}
