@@ -158,16 +158,16 @@ namespace Brivelin.CyAEC.Materials
 		/// Constructor
 		/// </summary>
 		public AECMaterialData(SerializationInfo info, StreamingContext context)
+			: base(info, context)
 		{
 			name = (string)info.GetValue("Name", typeof(string));
 			token = (string)info.GetValue("Token", typeof(string));
 			rawDensity = (double)info.GetValue("RawDensity", typeof(double));
 			weightDensity = (double)info.GetValue("WeightDensity", typeof(double));
 			thermalConductivity = (double)info.GetValue("ThermalConductivity", typeof(double));
-			// DataVersion is checked here before any base value is read from info, so this branch
-			// depends on what DataVersion holds at this point rather than on the stream; streams
-			// with version 3 or higher that lack the Y and Z entries fall back to the main
-			// conductivity through the catch below.
+			// DataVersion has been restored from the stream by the base constructor, so this branch
+			// follows the stored version; streams with version 3 or higher that lack the Y and Z
+			// entries fall back to the main conductivity through the catch below.
 			if (DataVersion > 2)
 			{
 				try
