@@ -936,9 +936,8 @@ namespace Brivelin.CyAEC.Materials
                     AECMaterialCategory cat = treeNode.Tag as AECMaterialCategory;
                     UltraTreeNode newCategoryNode = new UltraTreeNode(newName, editDlg.CurrentValue);
 
-                    // The category is created from the unprefixed text, while the node key carries
-                    // the prefix.
-                    AECMaterialCategory newCategory = new AECMaterialCategory(newCategoryNode.Text,isUser);
+                    // The category is created from the prefixed name, the same as the node key.
+                    AECMaterialCategory newCategory = new AECMaterialCategory(newName,isUser);
                     newCategoryNode.Tag = newCategory;
                     
                     Int32 index = treeNode.Nodes.Add(newCategoryNode);
