@@ -288,9 +288,16 @@ namespace Brivelin.CyAEC.Materials
                     configDB = new CyConfig(ResourceHelper.GetString("BuiltInMaterialDatabaseName"), false, CyConfigStorageType.Resource);
                 }
                                 
-                // The user library is always opened by name here, not from
-                // GlobalConfig.UserMaterialPath as ReadDatabase does.
-                userDB = new CyConfig(ResourceHelper.GetString("UserMaterialDatabaseName"), true);
+                // The user library is opened from the same place ReadDatabase reads it from.
+                string UserMaterialDatabasePath = string.Empty;
+                if (!string.IsNullOrEmpty(GlobalConfig.UserMaterialPath) && Directory.Exists(GlobalConfig.UserMaterialPath))
+                    UserMaterialDatabasePath = System.IO.Path.Combine(GlobalConfig.UserMaterialPath, ResourceHelper.GetString("UserMaterialDatabaseName") +
+                                                                CyConfig.DefaultConfigExtension);
+
+                if (File.Exists(UserMaterialDatabasePath))
+                    userDB = new CyConfig(UserMaterialDatabasePath);
+                else
+                    userDB = new CyConfig(ResourceHelper.GetString("UserMaterialDatabaseName"), true);
 
             }
             catch(Exception ex)
@@ -593,11 +600,9 @@ namespace Brivelin.CyAEC.Materials
                 }
                 else
                 {
-                    // The prefix is removed from the live category itself, not from a copy. After
-                    // a write, names in the in-memory tree no longer carry the user prefix.
-                    if (subCat.Name.StartsWith(AECMaterialDatabase.USER_PREFIX))
-                        subCat.Name = AECMaterialDatabase.StripPrefix(subCat.Name);
-                    curDestination = userDB[subCat.Name, true];
+                    // The prefix is removed only from the stored name; the in-memory category
+                    // keeps its user prefix.
+                    curDestination = userDB[AECMaterialDatabase.StripPrefix(subCat.Name), true];
                 }
 
                 // Below the top level, every sub-category goes to the same store as its top-level
