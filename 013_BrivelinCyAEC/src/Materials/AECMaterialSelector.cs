@@ -156,6 +156,7 @@ namespace Brivelin.CyAEC.Materials {
                 if ((materialList[materialIndex] != null)) {
                     this.materialList = materialList;
                     this.materialIndex = materialIndex;
+                    this.lastSelectedNode = null;
                     this.buttonMaterial.Text = this.Material.Name;
                     return;
                 }
@@ -176,8 +177,10 @@ namespace Brivelin.CyAEC.Materials {
             }
         }
         private void popupContainerMaterial_Opened(object sender, EventArgs e) {
-            // Assumes the root node exists; unlike Opening, this handler does not check for an
-            // empty tree.
+            // Like Opening, this handler does nothing when the tree is empty.
+            if ((this.treeViewMaterial.Nodes.Count < 1)) {
+                return;
+            }
             TreeNode node = this.treeViewMaterial.Nodes[0];
             if (!node.IsExpanded) {
                 node.Expand();
