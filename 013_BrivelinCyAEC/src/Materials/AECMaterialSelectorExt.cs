@@ -467,13 +467,10 @@ namespace Brivelin.CyAEC.Materials
                 TreeNode node = this.m_TreeView.GetNodeAt(e.Location);
                 if (node == null)
                     return;
-                // The material is applied only when some node was already selected, so the very
-                // first click in a tree without a selection selects nothing.
-                if (this.m_TreeView.SelectedNode != null)
-                {
-                    this.m_TreeView.SelectedNode = node;
-                    this.ApplyMaterialFromTreeView();
-                }
+                // The clicked node is selected and its material applied, also when the tree had no
+                // selection before.
+                this.m_TreeView.SelectedNode = node;
+                this.ApplyMaterialFromTreeView();
             }
             catch
             {
@@ -526,6 +523,7 @@ namespace Brivelin.CyAEC.Materials
                         material.LoadVisuMaterial();
                         material.SetVisuMaterialIndex(visuMaterialIndex);
                         this.m_MaterialList[this.m_MaterialIndex] = material;
+                        this.m_SelectedNode = (TreeNode)null;
                         this.m_EntryLabel.Text = material.Name;
                         this.m_UserMaterialPopupControlContainer.Close();
                         this.FireMaterialChanged((EventArgs)null);
