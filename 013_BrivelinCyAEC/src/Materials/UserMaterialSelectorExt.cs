@@ -3,6 +3,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 using Brivelin.CyGUI;
+using Brivelin.PrilaZo;
 using Brivelin.CyAEC.Collections;
 
 namespace Brivelin.CyAEC.Materials
@@ -131,8 +132,8 @@ namespace Brivelin.CyAEC.Materials
 		/// <summary>Event listener for the selector's MaterialChanged event.</summary>
 		private void MaterialSelectorMaterialChangedEventHandler(object sender, System.EventArgs e)
 		{
-			// Any exception from reading the selection or from subscribers is swallowed, so a
-			// failing handler stops later subscribers silently.
+			// Any exception from reading the selection or from subscribers is logged; a failing
+			// handler still stops later subscribers.
 			try
 			{
 				// Unlike the non-extended selector, this stores the selector's own instance
@@ -141,9 +142,9 @@ namespace Brivelin.CyAEC.Materials
 
 				FireMaterialChanged(e);// bubble the event up to the parent
 			}
-			catch
+			catch (Exception ex)
 			{
-
+				Logging.Log(this, "MaterialSelectorMaterialChangedEventHandler", ex, LoggingType.Error);
 			}
 		}
 
