@@ -13,6 +13,9 @@ namespace Brivelin.CyAEC.Model
     {
         private GuidCollList roomGuids;
 
+        [NonSerialized]
+        private RoomList handledRooms;
+
         public BApartment(Document doc, ApartmentProperties props, IAECModelNode parentNode) : base(doc, parentNode)
         {
             // A null or empty name is replaced with the default name before the properties are
@@ -92,6 +95,11 @@ namespace Brivelin.CyAEC.Model
                         this.Props.Rooms.Add(obj as BRoom);
                     }
 				}
+			}
+			this.handledRooms = new RoomList();
+			foreach (BRoom room in this.Props.Rooms)
+			{
+				this.handledRooms.Add(room);
 			}
 		}
 
@@ -177,9 +185,21 @@ namespace Brivelin.CyAEC.Model
         /// </summary>
         private void HandleRooms()
         {
+            if (this.handledRooms != null)
+            {
+                foreach (BRoom oldRoom in this.handledRooms)
+                {
+                    if (!this.Props.Rooms.Contains(oldRoom) && oldRoom.Props.Apartment == this)
+                    {
+                        oldRoom.Props.Apartment = null;
+                    }
+                }
+            }
+            this.handledRooms = new RoomList();
             for (int i = 0; i < this.Props.Rooms.Count; i++)
             {
                 BRoom room = this.Props.Rooms[i];
+                this.handledRooms.Add(room);
 
                 if (room.Props.Apartment != null)
                 {
