@@ -42,7 +42,7 @@ namespace Brivelin.CyAEC.Model
 			buildings		= source.buildings.Copy();
 			currentBuilding	= source.currentBuilding;
 
-			terrain			= (BTerrain)source.terrain.Clone();
+			terrain			= source.terrain != null ? (BTerrain)source.terrain.Clone() : null;
 		}
 
 		// deserialization constructor
@@ -230,8 +230,12 @@ namespace Brivelin.CyAEC.Model
 			// remove building
 			if (buildings.Contains(building) == false)
 			{
-				// This early return happens after an entry may have been opened in Environment
-				// mode, and it skips the matching CloseEntry below.
+				// This early return happens after an entry may have been opened above, so that
+				// entry is closed here first.
+				if (undoMode == Document.UndoMode.None)
+				{
+					Document.DocUndoManager.CloseEntry();
+				}
 				return;
 			}
 
@@ -317,12 +321,12 @@ namespace Brivelin.CyAEC.Model
 					searchBuilding	= CurrentBuilding;
 					break;
 				case ObjectSearchScope.CurrentStory:
-					// CurrentStory and CurrentFoil dereference CurrentBuilding without a null
-					// check, so these scopes need a current building.
-					searchStory		= CurrentBuilding.CurrentStory;
+					// CurrentStory and CurrentFoil search nothing when there is no current
+					// building.
+					searchStory		= CurrentBuilding != null ? CurrentBuilding.CurrentStory : null;
 					break;
 				case  ObjectSearchScope.CurrentFoil:
-					searchFoil		= CurrentBuilding.CurrentStory.CurrentFoil;
+					searchFoil		= CurrentBuilding != null ? CurrentBuilding.CurrentStory.CurrentFoil : null;
 					break;
 				case  ObjectSearchScope.GivenObject:
 					if (searchObject == null)
