@@ -13,11 +13,11 @@ namespace Brivelin.CyAEC.Model {
 		}
 
 		/// <summary>
-		/// Copy constructor always assigns a fresh GUID, so even CloneUndo yields an object whose
-		/// identity differs from the source.
+		/// Copy constructor keeps the source GUID, so CloneUndo yields an object whose
+		/// identity matches the source.
 		/// </summary>
 		public BRoomText(BRoomText source) : base(source) {
-			this.objectGuid = Guid.NewGuid();
+			this.objectGuid = source.objectGuid;
 		}
 
         protected BRoomText(SerializationInfo info, StreamingContext context) : base(info, context) {
