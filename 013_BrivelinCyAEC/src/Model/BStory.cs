@@ -122,6 +122,8 @@ namespace Brivelin.CyAEC.Model
 				currentFoil = foils.BaseObjectList[0] as BFoil;
 			}
 
+			roomNumbers = new ArrayList(source.roomNumbers);
+
 			Document.InsertedObjects += new Document.InsertObjectsEventHandler(OnInsertedObjects);
 		}
 
@@ -202,7 +204,7 @@ namespace Brivelin.CyAEC.Model
 						// height 2.8 and a ceiling preset of 0.2 give a thickness of 0.2 and a
 						// ceiling level of 2.6.
 						ceiling.Thickness = oldProps.Props.CeilingHeightPreset;
-						ceiling.CeilingProps.Level = oldProps.Level + oldProps.Height - oldProps.Props.CeilingHeightPreset;
+						ceiling.CeilingProps.Level = oldProps.Height - oldProps.Props.CeilingHeightPreset;
 					}
 					this.UpdateCeiling();
 					AECManager.UpdateClipping(Document);
@@ -488,7 +490,6 @@ namespace Brivelin.CyAEC.Model
 					if (foundStory || foundFoil) 
 					{
 						foundAssociated = true;
-						break;
 					}
 
 					if (foundAssociated) 
@@ -503,6 +504,7 @@ namespace Brivelin.CyAEC.Model
 								env.Terrain.TerrainObject.Rebuild(false);
 							}
 						}
+						break;
 					}
 				}
 			}
@@ -2919,7 +2921,9 @@ namespace Brivelin.CyAEC.Model
 		public LengthResult GetLengthResult (params object[] options)
 		{
 			// Only the first outline is measured, at the z of the transformation origin.
-			return FormulaCreator.CreateLengthResult(new Poly3(GetOutlineContours()[0], Transformation.Matrix.Origin.z));
+			Poly2List outlines = GetOutlineContours();
+			Poly2 outline = (outlines.Count > 0) ? outlines[0] : new Poly2();
+			return FormulaCreator.CreateLengthResult(new Poly3(outline, Transformation.Matrix.Origin.z));
 		}
 
 		#endregion
@@ -3438,8 +3442,8 @@ namespace Brivelin.CyAEC.Model
 
 		/// <summary>
 		/// Runs only when two rooms share a title. A title whose first five characters equal the
-		/// room resource text plus a space and whose rest is a number is renamed to the entry at
-		/// the same index in roomNumbers, so "Room 7" becomes "Room 3" when that entry is 3.
+		/// room resource text plus a space and whose rest is a number is renamed to the room's
+		/// own number, so "Room 7" becomes "Room 3" when that number is 3.
 		/// </summary>
 		private void ModifyRoomDescription()
 		{
@@ -3503,12 +3507,12 @@ namespace Brivelin.CyAEC.Model
 					continue;
 				}
 
-				if (nr == (int)roomNumbers[i])
+				if (nr == (int)rooms[i].Number)
 				{
 					continue;
 				}
 
-				rooms[i].Props.ObjectName = String.Format ("{0}{1}", sVormen, (int)roomNumbers[i]);
+				rooms[i].Props.ObjectName = String.Format ("{0}{1}", sVormen, (int)rooms[i].Number);
 			}
 		}
 
