@@ -37,9 +37,9 @@ namespace Brivelin.CyAEC.Model
 			if (preInitialize)
 			{
 				preInitialized = true;
-				// The resources are read from StoryPropertiesPage, not this page, so the
-				// pre-initialized size and title come from that page's resource file.
-				System.Resources.ResourceManager resources = new System.Resources.ResourceManager(typeof(StoryPropertiesPage));
+				// The resources are read from this page's resource file, so the
+				// pre-initialized size and title match the built page.
+				System.Resources.ResourceManager resources = new System.Resources.ResourceManager(typeof(StoryTransferPropertiesPage));
 				preInitSize = (Size)resources.GetObject("$this.Size");
 				preInitText = resources.GetString("$this.Text");
 			}
