@@ -136,7 +136,7 @@ namespace Brivelin.CyAEC.Model
       // write defaults of aggregated properties
       bool retVal = this.lineProps.WriteDefaults(eventArgs);
 
-      return configCategory.Configuration.PersistChanges();
+      return configCategory.Configuration.PersistChanges() && retVal;
     }
 
     /// <summary>
