@@ -56,6 +56,8 @@ namespace Brivelin.CyAEC.Model
 			{
 				components.Dispose();
 			}
+			if (disposing && _treeView != null)
+				_treeView.Dispose();
 			base.Dispose(disposing);
 		}
 
@@ -89,6 +91,7 @@ namespace Brivelin.CyAEC.Model
 				// The text is set even when the entry is null; the button caption changes only for
 				// a non-null entry that resolves to a category with a class option.
 				_entry = value;
+				_lastSelectedNode = null;
 				if (_entry != null)
 					_SelectTableEntry ();
 			}
