@@ -197,7 +197,7 @@ namespace Brivelin.CyAEC.Model
 					Vector2 P2 = new Vector2(point);
 					int choice = -1;
 					// First match in list order wins when contours overlap or share an edge.
-					for (int i = 0; i < toolCC.OutlineContours.Count; ++i)
+					for (int i = 0; toolCC.OutlineContours != null && i < toolCC.OutlineContours.Count; ++i)
 					{
 						if (toolCC.OutlineContours[i].IsPointInside(P2, true, true))
 						{
