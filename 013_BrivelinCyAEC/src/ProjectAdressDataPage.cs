@@ -59,15 +59,14 @@ namespace Brivelin.CyAEC
 			editRemarks.TextChanged	+= new EventHandler(base.OnDialogPageChanging);
 			editOfficeLine.TextChanged	+= new EventHandler(base.OnDialogPageChanging);
 
-			// Losing focus reports only a possible change, whereas remarks and office line report
-			// a change being made.
+			// Losing focus reports only a possible change.
 			comboTitle.LostFocus	+= new EventHandler(base.OnDialogPageMayChanged);
 			editName.LostFocus		+= new EventHandler(base.OnDialogPageMayChanged);
 			editStreet1.LostFocus	+= new EventHandler(base.OnDialogPageMayChanged);
 			editStreet2.LostFocus	+= new EventHandler(base.OnDialogPageMayChanged);
 			editTown.LostFocus		+= new EventHandler(base.OnDialogPageMayChanged);
-			editRemarks.LostFocus	+= new EventHandler(base.OnDialogPageChanging);
-			editOfficeLine.LostFocus	+= new EventHandler(base.OnDialogPageChanging);
+			editRemarks.LostFocus	+= new EventHandler(base.OnDialogPageMayChanged);
+			editOfficeLine.LostFocus	+= new EventHandler(base.OnDialogPageMayChanged);
 		}
 
         #region ProjectAdressDataPage - Component Designer generated code
