@@ -167,9 +167,10 @@ namespace Brivelin.CyAEC
                 }
                 else
                 {
-                  // Version 0 streams hold no roof keys either, so only the roof defaults are
-                  // applied here. The stair fields keep their field initializers.
+                  // Version 0 streams hold no roof keys either, so the roof defaults are
+                  // applied here. The stair fields get their stair defaults as well.
                   InitializeNewVariables();
+                  InitializeNewStairVariables();
                 }
             }
             catch (Exception ex)
