@@ -68,7 +68,7 @@ namespace Brivelin.CyNcStruct
 			{
                 if ((string.Compare(cnt.mName, obj.mName, true) == 0))
 				{
-                    cnt.mVal = obj.mVal.Clone() as string;
+                    cnt.mVal = obj.mVal == null ? null : obj.mVal.Clone() as string;
                     cnt.mIsForCompare = obj.mIsForCompare;
 					return cnt;
 				}
