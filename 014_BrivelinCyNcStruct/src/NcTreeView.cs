@@ -194,11 +194,10 @@ namespace Brivelin.CyNcStruct
 				NcNode _opClient = node.GetClient(_i);
 				if(_opClient != null)
 				{
-					// F_AddNode returns null when it throws, and the recursive Fill would then
-					// fail on treeNode.Nodes. That failure reaches FillTreeView's catch and stops
-					// the fill.
+					// F_AddNode logs and returns null when it throws; the subtree is then skipped.
 					TreeNode _tn = F_AddNode(_opClient, treeNode);
-					Fill(_opClient, _tn);
+					if(_tn != null)
+						Fill(_opClient, _tn);
 				}
 			}
 		}
@@ -305,18 +304,20 @@ namespace Brivelin.CyNcStruct
 							_tnSol.Tag       = _arg;
 							_tnSolids.Nodes.Add(_tnSol);
 							
-							// The boolean-operation label is added as a sibling of the solid node
-							// inside "Solids", not as its child.
+							// The boolean-operation label is added as a child of the solid node.
 							TreeNode _tnBoolS = new TreeNode("Boolean Operation: " + _arg.BooleanOperation);
-							_tnSolids.Nodes.Add(_tnBoolS);
+							_tnSol.Nodes.Add(_tnBoolS);
 							F_AddAttributs(_arg,ref _tnSol);
 						}
 					}
 				}
 				return _tn;
 			}
-			catch
-			{ return null; }
+			catch(Exception _ex)
+			{
+				Brivelin.PrilaZo.Logging.Log(this,"Tree-comp0031: Filling treeview", _ex.Message, Brivelin.PrilaZo.LoggingType.Error);
+				return null;
+			}
 		}
 
 
