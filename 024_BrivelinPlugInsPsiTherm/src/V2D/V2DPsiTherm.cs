@@ -236,6 +236,7 @@ namespace Brivelin.PlugIns.PsiTherm.V2D
                             item.DrawBorder(plotmanager, selectedBorderPen);
                         }                        			            
                     }
+                    selectedBorderPen.Dispose();
                 }
                 catch
                 {
@@ -341,6 +342,7 @@ namespace Brivelin.PlugIns.PsiTherm.V2D
                 {
                     item.DrawBorder(plotmanager, p);
                 }
+                p.Dispose();
             }
             if (this.propsRef.drawIsotherms)
             {		
@@ -367,6 +369,7 @@ namespace Brivelin.PlugIns.PsiTherm.V2D
                         item.DrawPoly(plotmanager, plotDataRef, System.Drawing.Color.Black, p.Width);
                     }
                 }
+                p.Dispose();
              }
             //Freie Isotherme zeichnen
             for(int i = 0; i < propsRef.DrawFreeIsoWith.Length;i++)
@@ -391,6 +394,7 @@ namespace Brivelin.PlugIns.PsiTherm.V2D
                             }
                         }
                     }
+                    p.Dispose();
                 }
             }
             if (this.propsRef.drawHeatFlowArrows)
