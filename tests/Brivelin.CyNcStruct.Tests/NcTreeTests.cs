@@ -63,6 +63,18 @@ namespace Brivelin.CyNcStruct.Tests
             }
         }
 
+        // A node's comment set and then cleared (null) is stored as cleared: reading it finds no value.
+        [Fact]
+        public void AttributeSetAgainToNullIsCleared()
+        {
+            NcNode node = new NcNode();
+            node.Attributes.SetValue("Comment", "old", false);
+            node.Attributes.SetValue("Comment", (string)null, false);
+
+            string comment = "";
+            Assert.False(node.Attributes.GetValue("Comment", ref comment));
+        }
+
         private static double Evaluate(NcNode part, NcNode plank)
         {
             NcPara para = new NcPara("X", 0.0, "&GETBreiteAussen*10");
