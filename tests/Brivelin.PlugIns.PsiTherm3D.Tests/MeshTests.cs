@@ -244,5 +244,32 @@ namespace Brivelin.PlugIns.PsiTherm3D.Tests
                 .Single(line => Math.Abs(line.Line.p1.y - line.Line.p2.y) < 1e-9);
             Assert.True(frame.Line.p1.y < 1 - 1e-6, "frame line at y " + frame.Line.p1.y);
         }
+
+        // A wbm file of one 1 x 1 slab and no boundary conditions (no BoundaryElements node) imports that slab (the
+        // scene manager started, as the program starts it).
+        [Fact]
+        public void WbmFileWithoutBoundaryElementsImportsItsSlab()
+        {
+            Brivelin.MeltaBex.Public.SceneManager.StartupInitialize();
+            Application.DocManager.NewDocument(false, null);
+            Document doc = (Document)Application.DocList[Application.DocList.Count - 1];
+            IView view = Application.CreateView(doc, new ViewManGraphics(doc, null), doc.ActiveFoil, false);
+            string points = "";
+            foreach (string xy in new[] { "0 0", "1 0", "1 1", "0 1" })
+                points += "<Point><Type>" + (points == "" ? ResourceHelper.GetString("WBImporter_XmlNodeName_BoundingPoly2") : "")
+                    + "</Type><X>" + xy.Split(' ')[0] + "</X><Y>" + xy.Split(' ')[1] + "</Y></Point>";
+            string file = System.IO.Path.GetTempFileName();
+            System.IO.File.WriteAllText(file, "<brivelin><Version value=\"2\"/><Construction><SlabNcBase><SuperSlabElements><SuperSlabElement>"
+                + "<Name>Concrete</Name><Qualification>C</Qualification><LambdaXYZ>2</LambdaXYZ><Color>0</Color><PointList>" + points
+                + "</PointList></SuperSlabElement></SuperSlabElements></SlabNcBase></Construction></brivelin>");
+            try
+            {
+                Assert.Single(new V2D.C1WBImporter(view, file).CreateSuperSlabElementsFromFile(2, 0.3));
+            }
+            finally
+            {
+                System.IO.File.Delete(file);
+            }
+        }
     }
 }
