@@ -1628,11 +1628,14 @@ namespace Brivelin.CyAEC.Elements
 					MemoryStream chunkContentStream = new MemoryStream(reader.ReadBytes(chunkContentSize));					
 				contour = (BaseOpeningElementContour) CyUtil.Serialization.Util.DefaultFormatter.Deserialize(chunkContentStream);				
 				chunkContentStream.Close();
-				fileChunk.Close();				
 			}
 			catch(Exception ex)
 			{
 				Logging.Log(null , AECStrings.CY_EXCEPTIONNOTACTIVATE_OPENINGELEMENT , ex.ToString() , LoggingType.Error);
+			}
+			finally
+			{
+				fileChunk.Close();
 			}
 			return contour;
 		}	
