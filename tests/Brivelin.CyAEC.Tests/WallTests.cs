@@ -1,5 +1,6 @@
 using System.Linq;
 using Brivelin.CyAEC.Elements;
+using Brivelin.CyAEC.Elements.Layer;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyCore;
@@ -129,6 +130,21 @@ namespace Brivelin.CyAEC.Tests
             Assert.Equal((4 + 2 * Half) * walls[0].Height, walls[0].GetWallSegmentArea(walls[0].WallSides[0].Segments[0], false, false), 6);
             // the storey's outline: the outer faces all round
             Assert.Equal(2 * (4 + 3 + 4 * Half) * walls[0].Height, story.GetOutlineArea(), 6);
+        }
+
+        [Fact]
+        public void ALayoutReadBackGivesEachLayerItsOwnMaterial()
+        {
+            // a light-weight wall's three layers, stored as a document stores them
+            BaseLayoutProperties layout = new BaseLayoutProperties(typeof(BaseWall), (int)WallType.LightWeight, true);
+            System.IO.MemoryStream stream = new System.IO.MemoryStream();
+            Brivelin.PrilaZo.Serialization.Util.DefaultFormatter.Serialize(stream, layout);
+            stream.Position = 0;
+            BaseLayoutProperties read = (BaseLayoutProperties)Brivelin.PrilaZo.Serialization.Util.DefaultFormatter.Deserialize(stream);
+
+            Assert.Equal(3, read.Layers.Count);
+            for (int i = 0; i < read.Layers.Count; i++)
+                Assert.Same(read.Materials[i], read.Layers[i].Material);
         }
     }
 }
