@@ -64,5 +64,18 @@ namespace Brivelin.CyAEC.Tests
             Assert.True(wall.Openings.Contains(window));
             Assert.Equal(full - window.Width * window.Height * wall.Thickness, wall.Solids[0].Volume(), 6);
         }
+
+        [Fact]
+        public void AWindowCanBeMovedAndItsPropertiesEdited()
+        {
+            Document doc = Aec.NewDocument();
+            BaseWall wall = Aec.InsertWall(doc, Aec.FirstStorey(doc), 0, 0, 4, 0);
+            Transform3D place = new Transform3D();
+            place.Move(new Vector3(2, 0, 1.5));
+            BaseWindow window = new BaseWindow(doc, wall, place, new Vector3(0, -1, 0), new System.Collections.ArrayList { new BaseWindowProperties() }, false);
+
+            Assert.True(window.IsMutableBy(Modifications.Move));
+            Assert.True(window.IsMutableBy(Modifications.AssignProperties));
+        }
     }
 }
