@@ -797,7 +797,7 @@ namespace Brivelin.CyAEC.Elements
 
 				BaseDoorProperties baseDoorProps = DoorProps;
 
-				if ( baseDoorProps != null && objectSize != null )
+				if ( baseDoorProps != null && objectSize != null && elementContour != null )
 				{
 					Matrix4 m;
 					// Mirroring turns the face winding inside out, so faces are reverted once and
