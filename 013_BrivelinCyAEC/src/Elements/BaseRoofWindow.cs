@@ -939,7 +939,8 @@ namespace Brivelin.CyAEC.Elements
 			BaseRoofWindowProperties rp = RoofWindowProps;
 
 			if (rp != null &&
-				objectSize != null)
+				objectSize != null &&
+				this.elementContour != null)
 			{
 				Matrix4 mat;
 				// The model is mirrored when the requested hinge side differs from the hinge side
