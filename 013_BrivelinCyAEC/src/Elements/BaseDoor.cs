@@ -603,6 +603,7 @@ namespace Brivelin.CyAEC.Elements
 					{
 						loadedMaterials = new MaterialList();
 					}
+					loadedMaterials.Clear();
 
 					foreach ( IMaterial vM in visualizationMaterials )
 					{
