@@ -122,6 +122,23 @@ namespace Brivelin.AECPlus.Tests
             Assert.True(ridge > 0);
         }
 
+        [Fact]
+        public void ARoofOnAFoilRaisedByOneMetreGoesUpOneMetreWithAllItsParts()
+        {
+            // what BFoilAEC.AdjustObjects asks of a roof when its storey's level changes
+            BaseRoofShape roof = RectangleRoof(10.0, 8.0, Math.PI / 4);
+            var parts = new System.Collections.Generic.List<CyAEC.Elements.AECElement>();
+            for (int k = -1; k < parts.Count; k++)
+                foreach (CyAEC.Elements.AECElement child in (k < 0 ? roof : parts[k]).Children)
+                    parts.Add(child);
+            double[] before = parts.ConvertAll(p => p.Transformation.ExtractTranslate().z).ToArray();
+
+            roof.OnFoilLevelChanged(roof.ParentStory, 1.0);
+
+            for (int i = 0; i < parts.Count; i++)
+                Assert.Equal(before[i] + 1.0, parts[i].Transformation.ExtractTranslate().z, 9);
+        }
+
         private static BaseRoofCrease EavesCrease(BaseRoofShape roof)
         {
             foreach (BaseRoofCrease crease in roof.FindChildren(typeof(BaseRoofCrease), true))
