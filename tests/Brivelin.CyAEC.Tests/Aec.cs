@@ -25,12 +25,14 @@ namespace Brivelin.CyAEC.Tests
             return AECManager.GetEnvironment(doc).CurrentBuilding.CurrentStory;
         }
 
-        /// <summary>An outer wall (0.365 thick, its layout's one layer) from p1 to p2, inserted on the storey's foil.</summary>
-        internal static BaseWall InsertWall(Document doc, BStory story, double x1, double y1, double x2, double y2)
+        /// <summary>An outer wall (0.365 thick unless told, its layout's one layer) from p1 to p2, inserted on the storey's foil.</summary>
+        internal static BaseWall InsertWall(Document doc, BStory story, double x1, double y1, double x2, double y2, double thickness = 0.365)
         {
             ArrayList props = new ArrayList();
             props.Add(new BaseWallProperties(typeof(BaseWall), 0, true));
-            props.Add(new BaseLayoutProperties(typeof(BaseWall), 0, true));
+            BaseLayoutProperties layout = new BaseLayoutProperties(typeof(BaseWall), 0, true);
+            layout.AdjustLayout(thickness);
+            props.Add(layout);
             BaseWall wall = new BaseWall(doc, story, new Vector3(x1, y1, 0), new Vector3(x2, y2, 0), 0, 0, props);
             doc.Insert(wall, story.CurrentFoil, Document.UndoMode.CreateItem);
             return wall;

@@ -104,6 +104,20 @@ namespace Brivelin.CyAEC.Tests
         }
 
         [Fact]
+        public void AWallGoingOnInLineAsAThinnerWallKeepsItsStraightFaces()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseWall a = Aec.InsertWall(doc, story, 0, 0, 4, 0);
+            Aec.InsertWall(doc, story, 4, 0, 8, 0, 0.24);
+            Aec.InsertWall(doc, story, 4, 0, 4, 3, 0.24);
+
+            // the thicker wall's face runs on to the joint and steps in there, it is not skewed onto the thinner one
+            Assert.True(HasPoint(a.TopViewEdgesIntersected, 4, -Half));
+            Assert.Equal(a.TopViewEdgesIntersected[0].y, a.TopViewEdgesIntersected[1].y, 9);
+        }
+
+        [Fact]
         public void AJoinedWallsSolidFillsItsMitredOutline()
         {
             Document doc = Aec.NewDocument();
