@@ -118,6 +118,21 @@ namespace Brivelin.CyAEC.Tests
         }
 
         [Fact]
+        public void AThicknessChangedAboutTheCentreLineKeepsTheWallInPlace()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseWall a = Aec.InsertWall(doc, story, 0, 0, 4, 0);
+
+            // no face chosen in the thickness options: the change is shared out about the centre line
+            a.Props.Thickness = 0.24;
+            AECManager.ChangeElement(a, false);
+
+            Assert.Equal(0, a.CenterLine.p1.y, 9);
+            Assert.True(HasPoint(a.TopViewEdgesIntersected, 4, 0.12));
+        }
+
+        [Fact]
         public void AJoinedWallsSolidFillsItsMitredOutline()
         {
             Document doc = Aec.NewDocument();
