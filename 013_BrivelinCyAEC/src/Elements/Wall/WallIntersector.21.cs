@@ -440,8 +440,8 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
                 Elements.BaseWall baseWall2 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid((arrayList[0] as IntersectionWall).WallGuid) as Elements.BaseWall;
 
-                // Walls with the same segments need no trimming.
-                if (BB(baseWall, baseWall2))
+                // Walls with the same segments, or a link whose wall is gone, need no trimming.
+                if (null == baseWall2 || BB(baseWall, baseWall2))
                 {
                     // no need to adjust if two wall have same segments
                     return;
