@@ -160,6 +160,7 @@ namespace Brivelin.CyAEC.Materials
                 // never points past the list's end at that moment.
                 this.m_MaterialList = materialList;
                 this.m_MaterialIndex = materialIndex;
+                this.m_SelectedNode = (TreeNode)null;
                 // This sets the label without raising MaterialChanged; initialization is not
                 // treated as a user change.
                 this.m_EntryLabel.Text = this.Material.Name;
