@@ -1102,9 +1102,10 @@ namespace Brivelin.CyAEC.Model
         public LengthResult GetLengthResult(params object[] options)
         {
             // Only the first outline contour of the first story is measured, placed at the
-            // building's own origin height; this throws if there are no stories or the first story
-            // has no contours.
-            return FormulaCreator.CreateLengthResult(new Poly3(this.stories[0].GetOutlineContours()[0], base.Transformation.Matrix.Origin.z));
+            // building's own origin height; a first story without contours gives length zero.
+            Poly2List outlines = this.stories[0].GetOutlineContours();
+            Poly2 outline = (outlines.Count > 0) ? outlines[0] : new Poly2();
+            return FormulaCreator.CreateLengthResult(new Poly3(outline, base.Transformation.Matrix.Origin.z));
         }
 
         //-- Object Serialization
