@@ -49,6 +49,29 @@ namespace Brivelin.CyAEC.Tests
         }
 
         [Fact]
+        public void AUserMaterialIsSavedToTheUserMaterialFolderItIsReadFrom()
+        {
+            string folder = System.IO.Path.Combine(aec.Folder, "user materials");
+            System.IO.Directory.CreateDirectory(folder);
+            System.IO.File.WriteAllText(System.IO.Path.Combine(folder, ResourceHelper.GetString("UserMaterialDatabaseName")
+                + Brivelin.PrilaZo.Configuration.CyConfig.DefaultConfigExtension), "<cyconfig><configuration name=\"user\" /></cyconfig>");
+            string name = "test material " + Guid.NewGuid().ToString("N");
+            Brivelin.PrilaZo.GlobalConfig.UserMaterialPath = folder;
+            try
+            {
+                AECMaterialDatabase database = Reread();
+                database.Root.Children[0].Materials.Add(new AECMaterial(new AECMaterialData(name)));
+                database.WriteDatabase();
+
+                Assert.NotNull(Reread().FindMaterial(name));
+            }
+            finally
+            {
+                Brivelin.PrilaZo.GlobalConfig.UserMaterialPath = string.Empty;
+            }
+        }
+
+        [Fact]
         public void AUserMaterialKeepsAShippedVisualMaterialAndLoadsIt()
         {
             AECMaterialDatabase database = AECManager.MaterialDatabase;
