@@ -94,6 +94,23 @@ namespace Brivelin.CyAEC.Tests
         }
 
         [Fact]
+        public void AMaterialSavedAndReadAgainKeepsItsYConductivityAndKindOfUse()
+        {
+            AECMaterialData data = new AECMaterialData("air layer");
+            data.ThermalConductivity = 0.5;
+            data.ThermalConductivityY = 0.2;
+            data.MaterialKindOfUse = eAECMaterialKindOfuse.air_static;
+            var stream = new System.IO.MemoryStream();
+            Brivelin.PrilaZo.Serialization.Util.DefaultFormatter.Serialize(stream, data);
+            stream.Position = 0;
+
+            var read = (AECMaterialData)Brivelin.PrilaZo.Serialization.Util.DefaultFormatter.Deserialize(stream);
+
+            Assert.Equal(0.2, read.ThermalConductivityY, 9);
+            Assert.Equal(eAECMaterialKindOfuse.air_static, read.MaterialKindOfUse);
+        }
+
+        [Fact]
         public void AnUnknownMaterialIsMadeOnlyWhenTheDefaultIsAskedFor()
         {
             AECMaterialDatabase database = AECManager.MaterialDatabase;
