@@ -78,6 +78,14 @@ namespace Brivelin.CyAEC.Tests
         }
 
         [Fact]
+        public void AStoreyWithoutWallsHasAnOutlineLengthOfZero()
+        {
+            Document doc = Aec.NewDocument();
+
+            Assert.Equal(0, Aec.FirstStorey(doc).GetLengthResult().Polygons[0].Length, 9);
+        }
+
+        [Fact]
         public void AnAddedStoreySavedAndOpenedAgainIsStillThere()
         {
             Document doc = Aec.NewDocument();
