@@ -64,6 +64,9 @@ namespace Brivelin.CyAEC.Materials {
                 if (components != null) {
                     components.Dispose();
                 }
+                if (treeViewMaterial != null) {
+                    treeViewMaterial.Dispose();
+                }
             }
             base.Dispose(disposing);
         }

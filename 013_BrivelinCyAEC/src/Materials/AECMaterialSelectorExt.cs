@@ -862,6 +862,10 @@ namespace Brivelin.CyAEC.Materials
             {
                 if (this.components != null)
                     this.components.Dispose();
+                if (this.m_TreeView != null)
+                    this.m_TreeView.Dispose();
+                if (this.m_UsedMaterialListBox != null)
+                    this.m_UsedMaterialListBox.Dispose();
             }
             base.Dispose(disposing);
         }
