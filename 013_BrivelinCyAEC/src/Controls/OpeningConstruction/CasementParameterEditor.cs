@@ -39,6 +39,8 @@ namespace Brivelin.CyAEC.Controls.OpeningConstruction
 			{
 				if(components != null)
 					components.Dispose();
+				if(casementParameterControl != null)
+					casementParameterControl.Dispose();
 			}
 			base.Dispose( disposing );
 		}

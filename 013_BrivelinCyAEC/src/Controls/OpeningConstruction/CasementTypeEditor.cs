@@ -34,6 +34,9 @@ namespace Brivelin.CyAEC.Controls.OpeningConstruction {
             if (components != null) {
                components.Dispose();
             }
+            if (typeControl != null) {
+               typeControl.Dispose();
+            }
          }
          base.Dispose(disposing);
       }
