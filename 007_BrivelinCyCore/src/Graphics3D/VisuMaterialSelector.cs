@@ -45,6 +45,8 @@ namespace Brivelin.CyCore.Graphics3D
             {
                 if (components != null)
                     components.Dispose();
+                if (listView != null)
+                    listView.Dispose();
                 if (m_pMaterial != null)
                 {
                     SceneManager.DisposeMaterial(m_pMaterial);
