@@ -54,6 +54,8 @@ namespace Brivelin.CyGUI.Controls
 				{
 				if( components != null )
 					components.Dispose();
+				if( m_CatalogFileSelectionControl != null )
+					m_CatalogFileSelectionControl.Dispose();
 				}
 			base.Dispose( disposing );
 			}

@@ -45,6 +45,8 @@ namespace Brivelin.CyGUI.Controls
 				{
 					this.components.Dispose();
 				}
+				if ( this.client != null )
+					this.client.Dispose();
 			}
 			base.Dispose (disposing);
 		}

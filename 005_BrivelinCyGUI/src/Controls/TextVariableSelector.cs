@@ -47,6 +47,8 @@ namespace Brivelin.CyGUI.Controls
 				{
 					this.components.Dispose();
 				}
+				if ( this.list != null )
+					this.list.Dispose();
 			}
 			base.Dispose (disposing);
 		}

@@ -23,6 +23,10 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
         {
           components.Dispose();
         }
+        if (m_expTreeView != null)
+          m_expTreeView.Dispose();
+        if (m_historyListBox != null)
+          m_historyListBox.Dispose();
       }
       base.Dispose(disposing);
     }
