@@ -61,21 +61,21 @@ namespace Brivelin.CyAEC.Elements {
       /// Constructs solid geometry for the wall
       /// </summary>
       public override void ConstructSolidGeometry() {
-        // Degenerate walls with zero length, zero height or coincident center-line points build no
-        // geometry.
-        if (Util.NearZero(Length) || Props.Height <= 0) {
-          return;
-        }
-
-        if (Util.NearZero(centerLine.p1.GetDistanceTo(centerLine.p2)))
-          return;
-
         // The old node is disposed so it is rebuilt from the new solids the next time it is
         // requested.
         if (visualizationObject != null)
           DisposeVisualizationObject(false);
 
         ClearSolidGeometry();
+
+        // Degenerate walls with zero length, zero height or coincident center-line points build no
+        // geometry, and Solids is left empty.
+        if (Util.NearZero(Length) || Props.Height <= 0) {
+          return;
+        }
+
+        if (Util.NearZero(centerLine.p1.GetDistanceTo(centerLine.p2)))
+          return;
 
         // in some constructions, inner polygon closes in itself: remove in this case
         innerPoly.RemoveUnnecessaryPoints();
