@@ -258,12 +258,13 @@ namespace Brivelin.CyAEC.Elements.Ceiling
                 }
             }
 
-            // The stored user material is appended to the existing materials. If none is stored
-            // and the list is empty, the default material is created, so Material and FillProps
-            // normally find an entry at index 0.
+            // The stored user material replaces the existing materials. If none is stored and the
+            // list is empty, the default material is created, so Material and FillProps normally
+            // find an entry at index 0.
             AECMaterial material = AECManager.UserMaterials[this.UniqueTypeDescription, 0, 0];
             if (material != null)
             {
+                DisposeAndClearMaterials();
                 materials.Add(material);
             }
 
