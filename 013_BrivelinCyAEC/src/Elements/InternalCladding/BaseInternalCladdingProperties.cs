@@ -146,6 +146,9 @@ namespace Brivelin.CyAEC.Elements.InternalCladding
         if (mat2 == null)
           mat2 = AECManager.MaterialDatabase.CreateMaterial(AECManager.MaterialDatabase.GetDefaultMaterialName("InternalCladding"), false, true);
 
+        // The material read replaces the present one rather than landing behind it.
+        if (mat2 != null)
+          this.DisposeAndClearMaterials();
         this.materials.Add(mat2);
       }
       else
