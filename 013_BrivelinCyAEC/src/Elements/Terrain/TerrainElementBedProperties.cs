@@ -212,6 +212,8 @@ namespace Brivelin.CyAEC.Elements.Terrain
 					defaultMat = AECManager.MaterialDatabase.CreateMaterial( AECManager.MaterialDatabase.GetDefaultMaterialName( "STR_AEC_MATERIALS_FOR_BEDS" ), false, true );
 				if( defaultMat != null )
 				{
+					// It replaces the present material rather than landing behind it.
+					DisposeAndClearMaterials();
 					materials.Add(defaultMat);
 				}
 			}
