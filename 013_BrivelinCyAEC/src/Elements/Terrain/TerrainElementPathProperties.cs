@@ -220,6 +220,8 @@ namespace Brivelin.CyAEC.Elements.Terrain
 					defaultMat = AECManager.MaterialDatabase.CreateMaterial( AECManager.MaterialDatabase.GetDefaultMaterialName( "STR_AEC_MATERIAL_FOR_TERRAINPATH" ), false , true);
 				if( defaultMat != null )
 				{
+					// It replaces the present material rather than landing behind it.
+					DisposeAndClearMaterials();
 					materials.Add(defaultMat);
 				}
 			}
