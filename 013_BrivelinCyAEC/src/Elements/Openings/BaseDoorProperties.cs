@@ -235,8 +235,10 @@ namespace Brivelin.CyAEC.Elements.Openings
 				mat = AECManager.MaterialDatabase.CreateMaterial(
 					AECManager.MaterialDatabase.GetDefaultMaterialName(
 					null), false, true);
-			// The material is appended without clearing the list. Calling this more than once adds
-			// more entries, and FrameMaterial and WriteDefaults only use index 0.
+			// The material replaces the present one, as FrameMaterial and WriteDefaults only use
+			// index 0.
+			if (mat != null)
+				this.DisposeAndClearMaterials();
 			int index = this.materials.Add(mat);
 
 			return true;
