@@ -1,7 +1,9 @@
 using System.Linq;
 using Brivelin.CyAEC.Elements;
+using Brivelin.CyAEC.Elements.Energy.Enev;
 using Brivelin.CyAEC.Elements.Layer;
 using Brivelin.CyAEC.Elements.Wall;
+using Brivelin.CyAEC.Materials;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyCore;
 using Brivelin.CyMath.Geo2D;
@@ -174,6 +176,21 @@ namespace Brivelin.CyAEC.Tests
             Assert.Equal(3, read.Layers.Count);
             for (int i = 0; i < read.Layers.Count; i++)
                 Assert.Same(read.Materials[i], read.Layers[i].Material);
+        }
+
+        [Fact]
+        public void EachLayerOfAWallLayoutKeepsItsMaterialInTheEnergyStructure()
+        {
+            BaseLayoutProperties layout = new BaseLayoutProperties(typeof(BaseWall), 0, false);
+            layout.Layers.Add(new BaseLayer(false, "plaster", 0.015, Brivelin.CyGUI.Drawing.LineProperties.Default));
+            layout.Materials.Add(new AECMaterial("brick", false));
+            layout.Materials.Add(new AECMaterial("plaster", false));
+            EnevSuperstructureProperties enev = new EnevSuperstructureProperties(typeof(BaseWall), 0);
+
+            Assert.True(enev.CreateFromBaseLayoutProperties(layout));
+
+            var layers = enev.Data.SectionList[0].LayerList;
+            Assert.Equal(new[] { "brick", "plaster" }, layers.Select(l => l.Material.MatName));
         }
     }
 }
