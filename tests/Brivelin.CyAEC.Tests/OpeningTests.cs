@@ -1,4 +1,5 @@
 using Brivelin.CyAEC.Elements;
+using Brivelin.CyAEC.Elements.OpeningConstruction;
 using Brivelin.CyAEC.Elements.Openings;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyCore;
@@ -76,6 +77,21 @@ namespace Brivelin.CyAEC.Tests
 
             Assert.True(window.IsMutableBy(Modifications.Move));
             Assert.True(window.IsMutableBy(Modifications.AssignProperties));
+        }
+
+        [Fact]
+        public void AConstructionCopiedOntoAnotherTakesItsKindAndSize()
+        {
+            Construction door = new Construction(true);
+            door.Width = 0.9;
+            door.Height = 2.1;
+            Construction copy = new Construction(false);
+
+            copy.CopyValuesFrom(door);
+
+            Assert.True(copy.IsDoor);
+            Assert.Equal(0.9, copy.Width);
+            Assert.Equal(2.1, copy.Height);
         }
     }
 }
