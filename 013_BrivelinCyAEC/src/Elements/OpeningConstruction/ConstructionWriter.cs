@@ -108,8 +108,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 
             try
             {
-                System.IO.Stream file = new System.IO.FileStream(pSaveFileName, System.IO.FileMode.Create);
-
+                using (System.IO.Stream file = new System.IO.FileStream(pSaveFileName, System.IO.FileMode.Create))
                 // BrivelinFile object
                 using (BrivelinFile hFile = new BrivelinFile())
                 {
@@ -133,10 +132,11 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 
                     // save construction
                     FileChunk pChnk = save(construction);
-                    if (pChnk != null)
+                    if (pChnk == null)
                     {
-                        hFile.Chunks.Add(pChnk);
+                        return false;
                     }
+                    hFile.Chunks.Add(pChnk);
 
                     // add preview
                     if (previewChunk != null)
@@ -145,13 +145,8 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
                     }
 
                     // write to file
-                    bool bResult = hFile.Write(file);
+                    return hFile.Write(file);
                 }
-
-                // close stream
-                file.Close();
-
-                return true;
             }
             catch (System.Exception e)
             {
