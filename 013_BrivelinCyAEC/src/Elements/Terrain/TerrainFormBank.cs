@@ -283,7 +283,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             int segs = props.Segments * 3;
             double Z = 0;
 
-            if (Document != null)
+            if (Document != null && AECManager.GetEnvironment(Document) != null)
             {
                 Z = AECManager.GetEnvironment(Document).Terrain.TopLevel;
             }
@@ -350,7 +350,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 
             double Z = 0;
 
-            if (Document != null)
+            if (Document != null && AECManager.GetEnvironment(Document) != null)
             {
                 Z = AECManager.GetEnvironment(Document).Terrain.TopLevel;
             }

@@ -260,7 +260,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			// the grid.
 			int heightPointsPerRow = TFDProps.Segments * 3;
 			double topLevel=0.0;
-			if( this.Document != null )
+			if( this.Document != null && AECManager.GetEnvironment(this.Document) != null )
 				topLevel=AECManager.GetEnvironment(this.Document).Terrain.TopLevel;
 			
 			foreach(VertexTriangle3 t in TerrainMath.DelauneyTriangulate(this.heightPoints))
@@ -383,7 +383,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 
 			double topLevel = 0.0;
 			
-			if( this.Document != null )
+			if( this.Document != null && AECManager.GetEnvironment(this.Document) != null )
 				topLevel=AECManager.GetEnvironment(this.Document).Terrain.TopLevel;
 
 			// The depth is negative, so multiplying by profile factors in 0..1 gives cuts from 0

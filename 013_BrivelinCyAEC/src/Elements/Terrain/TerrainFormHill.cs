@@ -253,7 +253,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 
 			int segments = props.Segments;			
 			double base_altitude = 0.0;
-			if (this.Document != null)
+			if (this.Document != null && CyAEC.AECManager.GetEnvironment(this.Document) != null)
 				base_altitude = CyAEC.AECManager.GetEnvironment(this.Document).Terrain.TopLevel;
 
 			VertexTriangle3List sols = TerrainMath.DelauneyTriangulate(this.heightPoints);
@@ -313,7 +313,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 				return;
 
 			double baseAltitude = 0.0;
-			if (this.Document != null)
+			if (this.Document != null && CyAEC.AECManager.GetEnvironment(this.Document) != null)
 				baseAltitude = CyAEC.AECManager.GetEnvironment(this.Document).Terrain.TopLevel;
 
 			double height = props.Height;

@@ -274,7 +274,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 
 			// Update
 			double topZ = 0;
-			if (this.Document != null)
+			if (this.Document != null && AECManager.GetEnvironment(this.Document) != null)
 			{
 				topZ = AECManager.GetEnvironment(this.Document).Terrain.TopLevel;
 			}
@@ -381,7 +381,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			double topZ = 0;
 			// With no document (the preview or the interpreter constructor), the terrain top is
 			// taken as 0.
-			if (this.Document != null)
+			if (this.Document != null && AECManager.GetEnvironment(this.Document) != null)
 			{
 				topZ = AECManager.GetEnvironment(this.Document).Terrain.TopLevel;
 			}

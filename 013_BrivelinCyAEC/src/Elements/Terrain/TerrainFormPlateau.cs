@@ -238,7 +238,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             int SEG_BASE = props.Segments * 3;
             double terrainBase = 0.0;
 
-            if(Document != null)
+            if(Document != null && AECManager.GetEnvironment(Document) != null)
                  terrainBase = AECManager.GetEnvironment(Document).Terrain.TopLevel;
 
             // The top surface is triangulated from the height points themselves, so a null
@@ -305,7 +305,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 
             double terrainBase = 0.0;
 
-            if (Document != null)
+            if (Document != null && AECManager.GetEnvironment(Document) != null)
                 terrainBase = AECManager.GetEnvironment(Document).Terrain.TopLevel;
 
             double height = props.Height;

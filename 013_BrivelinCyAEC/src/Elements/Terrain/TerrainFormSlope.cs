@@ -250,7 +250,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 
             int segments = localProps.Segments;
             double topLevel = 0;
-            if (Document != null)
+            if (Document != null && AECManager.GetEnvironment(Document) != null)
                 topLevel = AECManager.GetEnvironment(Document).Terrain.TopLevel;
 
             // This requires heightPoints to have been built by ConstructSolidGeometry.
@@ -305,7 +305,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
                 return;
 
             double topLevel = 0;
-            if (Document != null)
+            if (Document != null && AECManager.GetEnvironment(Document) != null)
                 topLevel = AECManager.GetEnvironment(Document).Terrain.TopLevel;
 
 			double height = localProps.Height;
