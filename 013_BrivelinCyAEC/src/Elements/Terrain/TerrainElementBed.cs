@@ -72,8 +72,8 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		public TerrainElementBed(TerrainElementBed source) : base(source)
 		{
 			// The outline is copied so that moving or reverting one element's polygon leaves the
-			// source untouched; a null source outline would fail here.
-			outerPoly = new Poly3(source.outerPoly);
+			// source untouched; a null source outline stays null.
+			outerPoly = source.outerPoly == null ? null : new Poly3(source.outerPoly);
 			Props.Material.UpdateVisuMaterials(visualizationMaterials);
 		}
 
@@ -96,7 +96,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			if (viewMan is ViewManTopView)
 			{
 				// Insert the top view.
-				Poly3 poly3 = new Poly3(outerPoly);
+				Poly3 poly3 = new Poly3(ElementPolygon);
 				// Set on a copy so the stored outline keeps its own Closed flag; the plan always
 				// shows the bed as a closed area.
 				poly3.Closed = true;

@@ -62,8 +62,8 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		public TerrainElementPath(TerrainElementPath source) : base(source)
 		{
 			// Copied so geometry edits on the clone never touch the source; a null source outline
-			// would fail here.
-			outerPoly = new Poly3(source.outerPoly);
+			// stays null.
+			outerPoly = source.outerPoly == null ? null : new Poly3(source.outerPoly);
 			Props.Material.UpdateVisuMaterials(visualizationMaterials);
 		}
 
@@ -133,7 +133,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			if (viewMan is ViewManTopView)
 			{
 				// Insert the top view.
-				Poly2 poly2 = new Poly2(outerPoly);
+				Poly2 poly2 = new Poly2(ElementPolygon);
 				// Closed is set on the 2D copy only, so outerPoly itself is left unchanged.
 				poly2.Closed = true;
 				// The outline is built in local coordinates, so the element transform is applied

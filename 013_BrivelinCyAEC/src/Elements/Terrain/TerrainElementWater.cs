@@ -65,7 +65,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		{
 			// The copy gets its own Poly3 built from the source outline, so later reconstruction
 			// of either element does not go through a shared instance.
-			outerPoly = new Poly3( source.outerPoly );
+			outerPoly = source.outerPoly == null ? null : new Poly3( source.outerPoly );
 			Props.Material.UpdateVisuMaterials( this.visualizationMaterials );
 		}
 		#endregion Constructors
