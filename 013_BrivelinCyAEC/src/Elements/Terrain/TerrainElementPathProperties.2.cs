@@ -196,11 +196,16 @@ namespace Brivelin.CyAEC.Elements.Terrain
 				AECMaterial mat = AECManager.UserMaterials[this.UniqueTypeDescription, 0, 0];
 				if (mat == null)
 					mat = AECManager.MaterialDatabase.CreateMaterial(AECManager.MaterialDatabase.GetDefaultMaterialName(A.PP.L(46926)), false, true);
-				// Adds to the current list without clearing it, so calling this on an object that
-				// already has materials appends another one after them; Material always reports
-				// the first.
+				// Replaces any existing materials so that Material reports this one.
 				if (mat != null)
+				{
+					if (this.materials.Count > 0)
+					{
+						this.materials.DisposeVisuMaterials();
+						this.materials.Clear();
+					}
 					this.materials.Add(mat);
+				}
 			}
 			else
 				success = false;

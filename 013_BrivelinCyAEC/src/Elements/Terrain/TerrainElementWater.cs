@@ -512,6 +512,11 @@ namespace Brivelin.CyAEC.Elements.Terrain
 					material = AECManager.MaterialDatabase.CreateMaterial( AECManager.MaterialDatabase.GetDefaultMaterialName( "EmptyAECMaterial.1" ), false, true ); 							
 				if( material != null ) 
 				{
+					if( materials.Count > 0 )
+					{
+						materials.DisposeVisuMaterials();
+						materials.Clear();
+					}
 					int index = materials.Add( material );
 				}
 			}
