@@ -32,7 +32,7 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 
 			// The default rectangle is 6 x 6. Segments starts at 13 here, but ReadDefaults falls
 			// back to 12 when no value is stored.
-			this.rect = new Rect2(-3.0, 3.0, 6, 6);						
+			this.rect = new Rect2(-3.0, -3.0, 6, 6);						
 			this.segments = 13;
 			this.preview3D = null;
 			this.previewObject = null;

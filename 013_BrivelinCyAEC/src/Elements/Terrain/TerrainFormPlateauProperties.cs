@@ -41,7 +41,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
         {
             height = 1.0;
             // The default is a 6 x 6 rectangle; the argument order follows the Rect2 constructor.
-            rect = new Rect2(-3, 3, 6, 6);
+            rect = new Rect2(-3, -3, 6, 6);
             segments = 11;
             // Slope is an angle in radians; pi/4 makes the rim as wide as the plateau is high.
             slope = Math.PI * 0.25f;
