@@ -120,5 +120,18 @@ namespace Brivelin.CyAEC.Tests
             // its top at the storey's top
             Assert.Equal(story.Level + story.Height, ceiling.Level + ceiling.Thickness, 6);
         }
+
+        [Fact]
+        public void AnUndoCopyOfARoomSolidRebuildsItsSolid()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            Aec.InsertRectangle(doc, story, 4, 3);
+            RoomSolid solid = new RoomSolid(doc, story.Rooms[0]);
+
+            RoomSolid copy = (RoomSolid)solid.CloneUndo();
+            copy.ConstructSolidGeometry();
+            Assert.Equal(1, copy.Solids.Count);
+        }
     }
 }
