@@ -101,6 +101,17 @@ namespace Brivelin.CyAEC.Tests
         }
     
         [Fact]
+        public void EditingTheCladdingOfACopiedRoofStyleLeavesTheOriginalAsItWas()
+        {
+            RoofStyleProperties style = new RoofStyleProperties();
+            double thickness = style.CladdingProps.CladdingThickness;
+
+            RoofStyleProperties copy = (RoofStyleProperties)style.Clone();
+            copy.CladdingProps.CladdingThickness = thickness + 0.1;
+            Assert.Equal(thickness, style.CladdingProps.CladdingThickness, 9);
+        }
+
+        [Fact]
         public void ARoofSavedAndOpenedAgainHasItsSurfaces()
         {
             Document doc = Aec.NewDocument();
