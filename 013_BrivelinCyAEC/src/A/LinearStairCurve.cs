@@ -152,8 +152,8 @@ namespace A
         internal override bool W(double x, double y, double tolerance, ref double distance)
         {
             Line2 line2 = new Line2(ht, hu, ht + Util.Cos(hv) * mLength, hu + Util.Sin(hv) * mLength);
-            // Point membership uses a fixed 1e-8 tolerance and ignores the tolerance argument.
-            if (IR.L(new Vector2(x, y), line2, 1E-08))
+            // A point off the line by more than the tolerance (plus 1e-8) is rejected.
+            if (IR.L(new Vector2(x, y), line2, tolerance + 1E-08))
             {
                 double num = x - ht;
                 double num1 = y - hu;
