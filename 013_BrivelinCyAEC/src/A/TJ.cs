@@ -389,7 +389,7 @@ namespace A
             }
             return sl;
          } catch (Exception exc) {
-            Logging.Log(this, exc.StackTrace, LoggingType.Error);
+            Logging.Log(this, exc.ToString(), LoggingType.Error);
             return null;
          }
       }

@@ -87,7 +87,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			{
                 // Any failure is logged and yields null rather than a partial list, so callers
                 // must handle null.
-                Logging.Log(this, ex.StackTrace, LoggingType.Error);
+                Logging.Log(this, ex.ToString(), LoggingType.Error);
 				return null;
 			}
 		}
