@@ -285,9 +285,10 @@ namespace Brivelin.CyAEC.Elements.Openings
 			if (option != null) option.Value = this.frameTexTransform.Matrix;
 
 			// Saves the first material as the user material for this type and subtype, which
-			// ReadDefaults looks up again. This assumes materials holds at least one entry.
-			AECManager.UserMaterials.Add(new AECMaterialContainerElement(
-				this.UniqueTypeDescription, this.subType, (int)0, this.materials[0] as AECMaterial));
+			// ReadDefaults looks up again; with no material there is none to save.
+			if (this.materials.Count > 0)
+				AECManager.UserMaterials.Add(new AECMaterialContainerElement(
+					this.UniqueTypeDescription, this.subType, (int)0, this.materials[0] as AECMaterial));
 			AECManager.UserMaterials.Write();
 
 			return category.Configuration.PersistChanges();

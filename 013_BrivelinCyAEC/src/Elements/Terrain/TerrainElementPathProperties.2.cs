@@ -241,7 +241,8 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			this.fillProps.WriteDefaults(eventArgs);
 
 			// Store user selected materials for re-use
-			AECManager.UserMaterials.Add(new AECMaterialContainerElement(this.UniqueTypeDescription, 0, 0, materials[0] as AECMaterial));
+			if (this.materials.Count > 0)
+				AECManager.UserMaterials.Add(new AECMaterialContainerElement(this.UniqueTypeDescription, 0, 0, materials[0] as AECMaterial));
 			AECManager.UserMaterials.Write();
 
 			return category.Configuration.PersistChanges();

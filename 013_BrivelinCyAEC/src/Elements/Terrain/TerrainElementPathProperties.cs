@@ -256,8 +256,10 @@ namespace Brivelin.CyAEC.Elements.Terrain
 
 			bool ldfRv = lineProps.WriteDefaults(eventArgs);
 			bool fdfRv = fillProps.WriteDefaults(eventArgs);
-            // Assumes at least one material; with an empty list materials[0] throws.
-            AECManager.UserMaterials.Add( new AECMaterialContainerElement( UniqueTypeDescription, 0, 0, materials[0] as AECMaterial ) );
+            if(materials.Count > 0)
+            {
+                AECManager.UserMaterials.Add( new AECMaterialContainerElement( UniqueTypeDescription, 0, 0, materials[0] as AECMaterial ) );
+            }
 			
             //Write material from the user state
             AECManager.UserMaterials.Write();
