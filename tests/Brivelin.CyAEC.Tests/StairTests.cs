@@ -42,5 +42,19 @@ namespace Brivelin.CyAEC.Tests
             for (int i = 1; i < tops.Length; i++)
                 Assert.Equal(rise, tops[i] - tops[i - 1], 6);
         }
+
+        /// <summary>The copy of a stair's settings the stair dialog edits keeps the handrail's wooden flag and staves spacing.</summary>
+        [Fact]
+        public void ACopyOfTheStairSettingsKeepsTheHandrailsStaves()
+        {
+            BaseStairProperties props = new BaseStairProperties(typeof(BaseStair), 0);
+            props.HandrailLeft.WoodenHandrail = true;
+            props.HandrailLeft.StavesDistance = 0.2;
+
+            BaseStairProperties copy = (BaseStairProperties)props.Clone();
+
+            Assert.True(copy.HandrailLeft.WoodenHandrail);
+            Assert.Equal(0.2, copy.HandrailLeft.StavesDistance);
+        }
     }
 }
