@@ -375,11 +375,7 @@ namespace Brivelin.CyAEC.Elements.Chimney
 					// One material per ChimneyMaterial value, in enum order. A stored user
 					// material is used if present, otherwise the database default for that name.
 					materialValues = Enum.GetValues(typeof(ChimneyMaterial));
-					if (materials.Count > 0)
-					{
-						materials.DisposeVisuMaterials();
-						materials.Clear();
-					}
+					DisposeAndClearMaterials();
 					// Placeholder storey for the inner material, replaced by UpdateMaterials.
 					storyGuidList = new GuidCollList();
 					storyGuidList.Add(Guid.Empty);

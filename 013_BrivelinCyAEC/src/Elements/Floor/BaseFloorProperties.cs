@@ -329,11 +329,7 @@ namespace Brivelin.CyAEC.Elements.Floor
 
             if (aecDefaultMat != null)
             {
-                if (materials.Count > 0)
-                {
-                    materials.DisposeVisuMaterials();
-                    materials.Clear();
-                }
+                DisposeAndClearMaterials();
                 materials.Add(aecDefaultMat);
             }
 

@@ -259,11 +259,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 				}
 				// Any existing materials are disposed and cleared first, so the base and top
 				// materials always land at indices 0 and 1.
-				if (materials.Count > 0)
-				{
-					materials.DisposeVisuMaterials();
-					materials.Clear();
-				}
+				DisposeAndClearMaterials();
 				int retVal1 = materials.Add(mat);
 
 				mat = AECManager.UserMaterials[UniqueTypeDescription, 0, 1];

@@ -199,11 +199,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 				// Replaces any existing materials so that Material reports this one.
 				if (mat != null)
 				{
-					if (this.materials.Count > 0)
-					{
-						this.materials.DisposeVisuMaterials();
-						this.materials.Clear();
-					}
+					this.DisposeAndClearMaterials();
 					this.materials.Add(mat);
 				}
 			}

@@ -512,11 +512,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 					material = AECManager.MaterialDatabase.CreateMaterial( AECManager.MaterialDatabase.GetDefaultMaterialName( "EmptyAECMaterial.1" ), false, true ); 							
 				if( material != null ) 
 				{
-					if( materials.Count > 0 )
-					{
-						materials.DisposeVisuMaterials();
-						materials.Clear();
-					}
+					DisposeAndClearMaterials();
 					int index = materials.Add( material );
 				}
 			}

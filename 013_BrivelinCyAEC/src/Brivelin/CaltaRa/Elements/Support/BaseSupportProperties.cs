@@ -283,11 +283,7 @@ namespace Brivelin.CyAEC.Elements.Support
 				}
 				if(currentMaterial!=null)
 				{
-					if(materials.Count>0)
-					{
-						materials.DisposeVisuMaterials();
-						materials.Clear();
-					}
+					DisposeAndClearMaterials();
 					int index=materials.Add(currentMaterial);
 				}
             }
