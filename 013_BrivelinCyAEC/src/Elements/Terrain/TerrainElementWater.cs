@@ -226,16 +226,14 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			if( visualizationObject != null )
 				DisposeVisualizationObject( true );
 
-			TerrainElementWaterProperties properties = Props;
-			// Without properties the method returns early, so outerPoly keeps its previous value,
-			// which may be null.
-			if( properties == null ) return;
 			BuildOuterPoly();
 		}
 
 		private void BuildOuterPoly()
 		{
 			TerrainElementWaterProperties properties = Props;
+			// Without properties the method returns early, so outerPoly keeps its previous value,
+			// which may be null.
 			if( properties == null ) return;
 			if( Props.Style == TerrainElementWater.Style.Lake )
 			{
