@@ -81,10 +81,10 @@ namespace Brivelin.CyNcStruct.Solids
         double _rad    = (2 * Math.PI)/_count;
         
         Poly3 _poly  = new Poly3();
-        // The extensions lengthen the body on both ends. The profile starts at -half of the total,
-        // so the body is centred on the origin and the extensions are split evenly.
+        // The extensions lengthen the body on their own ends. The profile starts at -(half the length
+        // plus the begin extension), so the unextended body is centred on the origin.
+        double _off  = 0.5 * _lenX + _exBegin;
         _lenX += _exBegin + _exEnd;
-        double _off  = 0.5 * _lenX;
         double _alpha = 0;
         
         for(int _i = 0; _i < _count; _i++)
@@ -108,12 +108,12 @@ namespace Brivelin.CyNcStruct.Solids
           
           // poly
           Poly3 _poly1  = new Poly3();
-          // The inner sweep is 0.1 longer and starts at the same -_off, so it pokes through the
-          // far end only. The near face is coplanar with the outer body.
+          // The inner sweep is 0.1 longer and starts 0.05 before -_off, so it pokes through
+          // both ends of the outer body.
           _alpha = 0; _lenX += 0.1;
           for(int _i = 0; _i < _count; _i++)
           {
-            _poly1.Points.Add(new Vector3(-_off, _ellWidth * Math.Cos(_alpha), _ellHeight * Math.Sin(_alpha)));
+            _poly1.Points.Add(new Vector3(-_off - 0.05, _ellWidth * Math.Cos(_alpha), _ellHeight * Math.Sin(_alpha)));
             _alpha += _rad;
           }  
 
