@@ -107,8 +107,8 @@ namespace Brivelin.CyNcStruct.Solids
         double yd = 0.5*widthY;
         double zd = 0.5*heightZ;
         // The half width grows if the apex lies further out, so the side faces always enclose it.
-        yd = Util.Max(Util.Abs(ps[0].y + 0.5), yd);
-        yd = Util.Max(Util.Abs(ps[5].y + 0.5), yd);
+        yd = Util.Max(Util.Abs(ps[0].y) + 0.5, yd);
+        yd = Util.Max(Util.Abs(ps[5].y) + 0.5, yd);
        
         // Each face edge is found where a line along x at the outer corner meets the plane through
         // the origin with that side's direction.
