@@ -40,11 +40,23 @@ namespace A
         public int f_
         {
             // Reads the stored count, which can differ from CountBlocks because the setter below
-            // does not resize the arrays.
+            // only grows the arrays and never shrinks them.
             get {return cntBlocks;}
-            // Changing the count here leaves the arrays at their old length, so the index checks
-            // in the getters and setters follow this value, not the array size.
-            set {cntBlocks = value;}
+            // Raising the count above the allocated size grows the arrays, so the index checks
+            // in the getters and setters always stay inside the arrays.
+            set
+            {
+                if (value > (parameters1 == null ? 0 : parameters1.Length))
+                {
+                    Array.Resize(ref startNodes, value);
+                    Array.Resize(ref endNodes, value);
+                    Array.Resize(ref boundaryNodes, value);
+                    Array.Resize(ref elementsInTriangle, value);
+                    Array.Resize(ref parameters1, value);
+                    Array.Resize(ref parameters2, value);
+                }
+                cntBlocks = value;
+            }
         }
         #endregion 
 
