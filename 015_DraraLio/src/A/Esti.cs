@@ -142,10 +142,9 @@ namespace A
         {
             double[] c = new double[n];
             double[] d = new double[n];
-            // c and d start at zero, so row 0 adds nothing to the sweep recurrence. diag[0],
-            // upper[0] and rhs[0] are never read.
-            c[0] = 0;
-            d[0] = 0;
+            // c and d start from row 0, scaled by its diagonal. lower[0] is never read.
+            c[0] = -upper[0] / diag[0];
+            d[0] = rhs[0] / diag[0];
 
             for (int i = 1; i < n; i++)
             {
@@ -155,6 +154,7 @@ namespace A
                 d[i] = (rhs[i] - lower[i] * d[i - 1]) / b;
             }
 
+            result[n - 1] = d[n - 1];
             for (int j = n - 2; j >= 0; j--)
             {
                 result[j] = c[j] * result[j + 1] + d[j];
