@@ -135,10 +135,10 @@ namespace A
 			this.boxSize = boxSize;
 			try
 			{
-				// Rows run along x and columns along y. The count is right/boxSize + 1 and ignores
-				// the left offset; for example, right = 10 and box = 3 gives 4 rows.
-				this.cntRows = (int)(cartRightPos / boxSize)+1;
-				this.cntCols =  (int)(cartTopPos / boxSize)+1;
+				// Rows run along x and columns along y. The count is (right - left)/boxSize + 1;
+				// for example, left = 0, right = 10 and box = 3 gives 4 rows.
+				this.cntRows = (int)((cartRightPos - cartLeftPos) / boxSize)+1;
+				this.cntCols =  (int)((cartTopPos - cartBottomPos) / boxSize)+1;
 
 				this.nodes = new NodeGrid.Cell[this.cntRows,this.cntCols];
 			} 
