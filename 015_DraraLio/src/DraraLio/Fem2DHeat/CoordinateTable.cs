@@ -36,8 +36,8 @@ namespace DraraLio.Fem2DHeat
             x_coords = (double[])info.GetValue(GI.L(9214), typeof(double[]));
             y_coords = (double[])info.GetValue(GI.L(9231), typeof(double[]));
             dirichletFlag = (byte[])info.GetValue(GI.L(9248), typeof(byte[]));
-            // The node count is taken from the array length, so after deserialization every slot
-            // counts as a node.
+            // The node count is taken from the array length; GetObjectData writes only the set
+            // slots.
             cnt_node = x_coords.Length;
 
         }
@@ -51,14 +51,19 @@ namespace DraraLio.Fem2DHeat
         }
 
         /// <summary>
-        /// Stores only the three arrays; the count is rebuilt from their length when the object is
-        /// read back.
+        /// Stores only the three arrays, cut to the node count, so the count rebuilt from their
+        /// length when the object is read back is right.
         /// </summary>
         public void GetObjectData(SerializationInfo info, StreamingContext context)
         {
-            info.AddValue(GI.L(9214), x_coords);
-            info.AddValue(GI.L(9231), y_coords);
-            info.AddValue(GI.L(9248), dirichletFlag);
+            double[] x = x_coords, y = y_coords;
+            byte[] flags = dirichletFlag;
+            Array.Resize(ref x, cnt_node);
+            Array.Resize(ref y, cnt_node);
+            Array.Resize(ref flags, cnt_node);
+            info.AddValue(GI.L(9214), x);
+            info.AddValue(GI.L(9231), y);
+            info.AddValue(GI.L(9248), flags);
         }
         /// <summary>
         /// Copies node table data from another node table.
