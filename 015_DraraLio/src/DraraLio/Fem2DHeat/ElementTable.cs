@@ -36,13 +36,16 @@ namespace DraraLio.Fem2DHeat
         {
             // Tags are not serialized
             node1 = (int[])info.GetValue(GI.L(9374), typeof(int[]));
-            // tags and toRefine are not restored here and stay null, so tag and refinement lookups
-            // throw after deserialization.
+            // tags and toRefine are not stored; they are recreated below with default values.
             node2 = (int[])info.GetValue(GI.L(9385), typeof(int[]));
             node3 = (int[])info.GetValue(GI.L(9396), typeof(int[]));
             mb = (int[])info.GetValue(GI.L(9407), typeof(int[]));
             // The element count is rebuilt from the array length.
             this.cnt_elements = this.node1.Length;
+            this.tags = new object[this.cnt_elements];
+            this.toRefine = new bool[this.cnt_elements];
+            for (int a = 0; a < this.cnt_elements; a++)
+                this.toRefine[a] = true;
         }
 
         ~ElementTable()
