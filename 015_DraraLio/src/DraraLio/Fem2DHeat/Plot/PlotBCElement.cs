@@ -56,6 +56,7 @@ namespace DraraLio.Fem2DHeat.Plot {
           Point p1 = pm.WCtoDC(nodes[0].coords[0], nodes[0].coords[1]);
           Point p2 = pm.WCtoDC(nodes[1].coords[0], nodes[1].coords[1]);
           pm.G.DrawLine(pen, p1, p2);
+          pen.Dispose();
           return;
         case eBCType.Dirichlet:
           // A Dirichlet segment is drawn solid, width 3, in the colour of t1. t2 is ignored.
@@ -71,6 +72,7 @@ namespace DraraLio.Fem2DHeat.Plot {
           Point p11 = pm.WCtoDC(nodes[0].coords[0], nodes[0].coords[1]);
           Point p22 = pm.WCtoDC(nodes[1].coords[0], nodes[1].coords[1]);
           pm.G.DrawLine(pen, p11, p22);
+          pen.Dispose();
           return;
         case eBCType.Robin: {
             float xDim = nodes[1].coords[0] - nodes[0].coords[0];
@@ -90,6 +92,7 @@ namespace DraraLio.Fem2DHeat.Plot {
             Point p111 = pm.WCtoDC(nodes[0].coords[0], nodes[0].coords[1]);
             Point p222 = pm.WCtoDC(nodes[1].coords[0], nodes[1].coords[1]);
             pm.G.DrawLine(pen, p111, p222);
+            pen.Dispose();
             // The second line lies over the first, so the t2 colour is the one that stays visible.
             fT1 = (t2 - parent.minT) * parent.scaleT;
             f1R = PlotManager.GetColor(PlotManager.eColor.R, (int)fT1);
@@ -102,7 +105,8 @@ namespace DraraLio.Fem2DHeat.Plot {
             pen.DashStyle = System.Drawing.Drawing2D.DashStyle.DashDotDot;
             p111 = pm.WCtoDC(nodes[0].coords[0], nodes[0].coords[1]);
             p222 = pm.WCtoDC(nodes[1].coords[0], nodes[1].coords[1]);
-            pm.G.DrawLine(pen, p111, p222); }
+            pm.G.DrawLine(pen, p111, p222);
+            pen.Dispose(); }
           return;
       }
     }
