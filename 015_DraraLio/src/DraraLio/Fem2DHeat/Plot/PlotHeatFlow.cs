@@ -120,11 +120,11 @@ namespace DraraLio.Fem2DHeat.Plot
 			float maxMag = 0;
 			foreach (PlotHeatFlowVector vec in flowVectors)
 				maxMag = Math.Max(maxMag, Math.Abs(vec.Vector.temperature));
-			// With no vectors, or all magnitudes zero, maxMag is 0 and factor becomes infinity or
-			// NaN; no vectors are scaled in the first case.
+			// With no vectors, or all magnitudes zero, maxMag is 0 and no vectors are scaled.
 			float factor = maxArrowLen / maxMag;
-			foreach (PlotHeatFlowVector vec in flowVectors)
-				vec.Vector.temperature *= factor;
+			if (maxMag > 0)
+				foreach (PlotHeatFlowVector vec in flowVectors)
+					vec.Vector.temperature *= factor;
 		}
         #region IPlotListElement-Member
         public void Unlock()
