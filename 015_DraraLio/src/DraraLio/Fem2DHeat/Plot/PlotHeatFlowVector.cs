@@ -117,6 +117,7 @@ namespace DraraLio.Fem2DHeat.Plot
             m3.Rotate(phi , MatrixOrder.Append);
                     m3.Translate(Pos.coords[0], Pos.coords[1], MatrixOrder.Append);
                 m3.TransformPoints(Points);
+            m3.Dispose();
             
             // Transform the heatflow arrow into device coordinates
             Point[] deviceCoords = new Point[Points.Length];
