@@ -53,9 +53,9 @@ namespace DraraLio.Fem2DHeat.Plot {
           pts[i] = pm.WCtoDC(nodes[i].coords[0], nodes[i].coords[1]);
         }
 
-        Pen pen = new Pen(color, penWidth);
-  
-        pm.G.DrawLines(pen, pts);
+        using (Pen pen = new Pen(color, penWidth)) {
+          pm.G.DrawLines(pen, pts);
+        }
       }
       catch (Exception) { }
     }
