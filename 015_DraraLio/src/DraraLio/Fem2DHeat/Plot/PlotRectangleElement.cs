@@ -31,7 +31,7 @@ namespace DraraLio.Fem2DHeat.Plot {
       nodes[1] = n2;
       nodes[2] = n3;
       nodes[3] = n4;
-      normalTempVector = null;
+      normalTempVector = nT;
       this.matNum = matNum;
     }
 
@@ -74,7 +74,7 @@ namespace DraraLio.Fem2DHeat.Plot {
         // TransformPoints on integer Points rounds the scaled corners back to whole pixels.
         m.TransformPoints(pts);
         if (colorArgb != -1) {
-          SolidBrush fb3 = new SolidBrush(Color.FromArgb(colorArgb));
+          using (SolidBrush fb3 = new SolidBrush(Color.FromArgb(colorArgb)))
           pm.G.FillPolygon(fb3, pts);
         }
         pm.G.DrawPolygon(pen, pts);
@@ -85,7 +85,7 @@ namespace DraraLio.Fem2DHeat.Plot {
         pts2[j] = pm.WCtoDC(nodes[j].coords[0], nodes[j].coords[1]);
       }
       if (colorArgb != -1) {
-        SolidBrush fb32 = new SolidBrush(Color.FromArgb(colorArgb));
+        using (SolidBrush fb32 = new SolidBrush(Color.FromArgb(colorArgb)))
         pm.G.FillPolygon(fb32, pts2);
       }
       pm.G.DrawPolygon(pen, pts2);
@@ -116,7 +116,7 @@ namespace DraraLio.Fem2DHeat.Plot {
       int iG = (int)(255 * fG);
       int iB = (int)(255 * fB);
       // pm.TransparenceFactor is used as the alpha channel of the fill.
-      SolidBrush fb = new SolidBrush(Color.FromArgb(pm.TransparenceFactor, iR, iG, iB));
+      using (SolidBrush fb = new SolidBrush(Color.FromArgb(pm.TransparenceFactor, iR, iG, iB)))
       pm.G.FillPolygon(fb, pts);
     }
   }
