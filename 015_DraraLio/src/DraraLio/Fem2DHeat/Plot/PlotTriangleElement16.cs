@@ -130,8 +130,9 @@ namespace DraraLio.Fem2DHeat.Plot
             // Moves the label 5 device pixels up from the centroid.
             centy -= 5;
             Point p = new Point((int)centx, (int)centy);           
+            using (Font font = new Font("Microsoft Sans Serif", 10.0f))
             pm.G.DrawString(s, 
-                            new Font("Microsoft Sans Serif", 10.0f),  
+                            font,  
                             Brushes.Black,
                             p);
 
@@ -230,7 +231,7 @@ namespace DraraLio.Fem2DHeat.Plot
             {
                 // Under 2, the sub-triangle is filled with the first node's colour alone, as a
                 // gradient cannot be built on it.
-                SolidBrush sBrush = new SolidBrush(Color.FromArgb(pm.TransparenceFactor, allColors[L]));
+                using (SolidBrush sBrush = new SolidBrush(Color.FromArgb(pm.TransparenceFactor, allColors[L])))
                 pm.G.FillPolygon(sBrush, pts);
                 return;
             }
