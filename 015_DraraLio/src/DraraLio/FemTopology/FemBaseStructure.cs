@@ -195,9 +195,13 @@ namespace DraraLio.FemTopology
                 // can run other UI handlers re-entrantly during the computation.
                 System.Windows.Forms.Application.DoEvents();
             }
-            else if (OnCalculateEvent != null)
+            else
             {
-                OnCalculateEvent(args);
+                MeFemThermEvents.OnCalculateEventHandler handler = OnCalculateEvent;
+                if (handler != null)
+                {
+                    handler(args);
+                }
             }
         }
 
