@@ -45,7 +45,7 @@ namespace DraraLio.FemTopology
 
         #region 私有数据
 
-        private static double[] et = new double[] { 0.0, -1, 1, 1, -1 };
+        private static double[] et = new double[] { 0.0, -1, -1, 1, 1 };
         private static double[] eta = new double[] { 0.0, -1, 1, 1, -1 };
         #endregion
 
