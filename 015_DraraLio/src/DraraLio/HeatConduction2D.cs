@@ -185,13 +185,14 @@ namespace DraraLio
     }
 
     /// <summary>
-    /// Writes only the coordinate and element tables, matching what the deserialization constructor
-    /// reads.
+    /// Writes the coordinate and element tables and the solver type, matching what the
+    /// deserialization constructor reads.
     /// </summary>
     public void GetObjectData(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context)
     {
       info.AddValue(GI.L(1), coordtab);
       info.AddValue(GI.L(18), eleTab);
+      info.AddValue(GI.L(3957), solveType);
     }
     internal void RaiseOnCalculate(MeFemEventArgs args)
     {
@@ -446,7 +447,7 @@ namespace DraraLio
         {
           for (int col = 1; col <= 3; col++)
           {
-            transformed[row] = transformed[row] + point[row] * Si[row, col] * invDet;
+            transformed[row] = transformed[row] + point[col] * Si[row, col] * invDet;
           }
         }
         result.Add(transformed);
@@ -1583,7 +1584,7 @@ namespace DraraLio
     }
     /// <summary>
     /// Zeroes S, vh and lv first, because the element and boundary steps only add to them.
-    /// Boundaries are applied in table order, and an unknown boundary type throws.
+    /// Fixed temperatures are applied after all other boundaries, and an unknown boundary type throws.
     /// </summary>
     public bool CreateStiffnessMatrix(bool withBoundarys)
     {
@@ -1606,7 +1607,6 @@ namespace DraraLio
           switch (boundaryTable.T(i))
           {
             case 1:
-              ApplyFixedTemperature(i, 1, 2);
               break;
             case 2:
               ApplyHeatFlux(i);
@@ -1616,6 +1616,13 @@ namespace DraraLio
               break;
             default:
               throw new Exception(GI.L(3660) + i.ToString());
+          }
+        }
+        for (int i = 1; i <= boundaryTable.f_; i++)
+        {
+          if (boundaryTable.T(i) == 1)
+          {
+            ApplyFixedTemperature(i, 1, 2);
           }
         }
       }
