@@ -236,7 +236,7 @@ namespace Brivelin.CyCatalog.Addresses
             if(ad == null)
                 return false;
             if(_company == ad._company)
-                if(_firstName == ad._firstName)
+                if(_firstName == ad._firstName && _postalCode == ad._postalCode)
                     if(_town == ad._town)
                         if(_address == ad._address)
                             if(_phone == ad._phone)
@@ -259,7 +259,7 @@ namespace Brivelin.CyCatalog.Addresses
         /// </summary>
         public override int GetHashCode()
         {
-            return _company.GetHashCode() ^ _firstName.GetHashCode() ^ _town.GetHashCode() ^ _address.GetHashCode ()^
+            return _company.GetHashCode() ^ _firstName.GetHashCode() ^ _postalCode.GetHashCode() ^ _town.GetHashCode() ^ _address.GetHashCode ()^
                    _phone.GetHashCode() ^ _fax.GetHashCode() ^ _eMail.GetHashCode() ^ _workingZones.GetHashCode() ^ 
                    (_logo != null ? _logo.GetHashCode() : 0) ^ _businessInfo.GetHashCode() ^ _url.GetHashCode() ^ _workingStatus.GetHashCode()
                     ^ _jobTitle.GetHashCode() ^ _comment.GetHashCode();
