@@ -170,15 +170,11 @@ namespace Brivelin.CyCatalog.Addresses {
 			if (!string.IsNullOrEmpty(databasePath)) {
 				if (System.IO.File.Exists(databasePath)) {
 					System.Xml.XPath.XPathDocument doc_business = new System.Xml.XPath.XPathDocument(databasePath);
-					// This reads the first child of DocumentElement and then its siblings. Each
-					// sibling becomes one AddressData, whatever its element name.
-					System.Xml.XPath.XPathNodeIterator nit_business = doc_business.CreateNavigator().Select("/DocumentElement");
-					nit_business.MoveNext();
-					nit_business.Current.MoveToFirstChild();
+					// This reads every child of DocumentElement and of its MapBusiness element, where
+					// AddAdressToDatabase saves. Each becomes one AddressData, whatever its element name.
+					System.Xml.XPath.XPathNodeIterator nit_business = doc_business.CreateNavigator().Select("/DocumentElement/*[not(self::MapBusiness)] | /DocumentElement/MapBusiness/*");
 
-					resultList.Add(GetAddressData(nit_business.Current));
-
-					while (nit_business.Current.MoveToNext()) {
+					while (nit_business.MoveNext()) {
 						resultList.Add(GetAddressData(nit_business.Current));
 					}
 				}
@@ -198,18 +194,16 @@ namespace Brivelin.CyCatalog.Addresses {
 			if (!string.IsNullOrEmpty(databasePath)) {
 				if (System.IO.File.Exists(databasePath)) {
 					System.Xml.XPath.XPathDocument doc_business = new System.Xml.XPath.XPathDocument(databasePath);
-					System.Xml.XPath.XPathNodeIterator nit_root = doc_business.CreateNavigator().Select("/DocumentElement");
-					nit_root.MoveNext();
-					nit_root.Current.MoveToFirstChild();
+					System.Xml.XPath.XPathNodeIterator nit_root = doc_business.CreateNavigator().Select("/DocumentElement/*[not(self::MapBusiness)] | /DocumentElement/MapBusiness/*");
 
-					// Each top-level child is tested on its own. Its first "Occupationgroup" child
+					// Each address is tested on its own. Its first "Occupationgroup" child
 					// supplies the ids for the region, occupation and category filters.
-					do {
+					while (nit_root.MoveNext()) {
 						System.Xml.XPath.XPathNodeIterator map_businesses = nit_root.Current.Select("Occupationgroup");
 						map_businesses.MoveNext();
 
 						FilterListType(map_businesses.Current, filter, nit_root.Current, resultList);
-					} while (nit_root.Current.MoveToNext());
+					}
 				}
 			}
 
@@ -398,7 +392,7 @@ namespace Brivelin.CyCatalog.Addresses {
             // check if the occupation group was already added (if it doesn't exist in the database yet)
 			BusinessSegmentInfo tmpBusinessSegmentInfo = null;
 
-			if (string.IsNullOrEmpty(occupation)) {
+			if (!string.IsNullOrEmpty(occupation)) {
 				if (!categories.ContainsValue(occupation)) {
 					foreach (Brivelin.CyCore.Collections.StringObjectPair pair in occupationGroups) {
 						BusinessSegmentInfo bsInfo = pair.Value as BusinessSegmentInfo;
@@ -410,19 +404,19 @@ namespace Brivelin.CyCatalog.Addresses {
 					}
 
 					// find new key
-					while (categories.ContainsKey(tmpOccupationId.ToString()))
+					while (occupationGroups.ContainsKey(tmpOccupationId.ToString()))
 						tmpOccupationId += 1;
 
 					tmpBusinessSegmentInfo = new BusinessSegmentInfo(occupation, tmpOccupationId.ToString());
 
-					int tmpResult = occupationGroups.Add(tmpCategoryId.ToString(), occupation);
+					int tmpResult = occupationGroups.Add(tmpOccupationId.ToString(), tmpBusinessSegmentInfo);
 
 					// add to database
 					string path_occupations = System.IO.Path.Combine(Brivelin.PrilaZo.GlobalConfig.DatabasePath, "200_Addresses/BT_Einstellungen.xml");
 
 					System.Xml.XmlDocument doc = new System.Xml.XmlDocument();
 					doc.Load(path_occupations);
-					System.Xml.XmlNode parentNode = doc.FirstChild;
+					System.Xml.XmlNode parentNode = doc.DocumentElement;
 					System.Xml.XmlElement occupationElement = doc.CreateElement("Occupationgroup");
 
 					occupationElement.SetAttribute("intOccupationGroupID", tmpOccupationId.ToString());
@@ -461,12 +455,14 @@ namespace Brivelin.CyCatalog.Addresses {
 						string replacedExpression = xPathExpression.Replace("<PLACEHOLDER>", bsInfo.ID);
 						System.Xml.XPath.XPathNodeIterator nit = nav.Select(replacedExpression);
 
-						nit.Current.DeleteSelf();
+						if (nit.MoveNext())
+							nit.Current.DeleteSelf();
 
-						System.Xml.XmlNode parentNode = doc.FirstChild;
+						System.Xml.XmlNode parentNode = doc.DocumentElement;
 						System.Xml.XmlElement occupationsElement = doc.CreateElement("Kategorien");
 
-						occupationsElement.SetAttribute("Kategorie_ID", tmpCategoryId.ToString());
+						occupationsElement.SetAttribute("intOccupationGroupID", tmpCategoryId.ToString());
+						occupationsElement.SetAttribute("Bezeichnung", newOccupation.Name);
 						parentNode.AppendChild(occupationsElement);
 
 						doc.Save(path_occupationsAndCategories);
@@ -496,10 +492,10 @@ namespace Brivelin.CyCatalog.Addresses {
 
 					System.Xml.XmlDocument doc = new System.Xml.XmlDocument();
 					doc.Load(path_categories);
-					System.Xml.XmlNode parentNode = doc.FirstChild;
-					// The new category is appended under the document's first child, with its id
+					System.Xml.XmlNode parentNode = doc.DocumentElement;
+					// The new category is appended under the document element, with its id
 					// and label as attributes.
-					System.Xml.XmlElement categoryElement = doc.CreateElement("lstCategoryIDs");
+					System.Xml.XmlElement categoryElement = doc.CreateElement("Kategorien");
 
 					categoryElement.SetAttribute("intOccupationGroupID", tmpCategoryId.ToString());
 					categoryElement.SetAttribute("Bezeichnung", category);
@@ -538,7 +534,7 @@ namespace Brivelin.CyCatalog.Addresses {
 
             // behält nur die korrekten Regionen ohne Leerstellen
 			foreach (string region in tmpRegions) {
-				if (!string.IsNullOrEmpty(region)) {
+				if (!string.IsNullOrEmpty(region) && federalStates.GetByKey(region) != null) {
 					result.WorkingRadius.Add(federalStates.GetByKey(region).ToString());
 				}
 			}
@@ -607,7 +603,8 @@ namespace Brivelin.CyCatalog.Addresses {
 				dataStream = new System.IO.MemoryStream(System.Convert.FromBase64String(navCloneValue));
 				// Logo attribute could throw a format exception (Base-64 string length must be 4):
 				if (dataStream.Length > 0)
-					result.Logo = System.Drawing.Image.FromStream(dataStream);
+					using (System.Drawing.Image tmpLogo = System.Drawing.Image.FromStream(dataStream))
+						result.Logo = new System.Drawing.Bitmap(tmpLogo);
 			}
 			catch {
 			}
