@@ -271,6 +271,7 @@ namespace Brivelin.CyCatalog
 				}
 
 				subDirectories[0] = value;
+				subDirectoriesLastAccessed[0] = String.Empty;
 
 				// Reloads only when the edited category is the one on screen; other categories
 				// pick up the new folder when they are next selected.
@@ -298,6 +299,7 @@ namespace Brivelin.CyCatalog
 				}
 
 				subDirectories[1] = value;
+				subDirectoriesLastAccessed[1] = String.Empty;
 
 				if (currentCategory == CatalogCategoryType.Textures)
 				{
@@ -323,6 +325,7 @@ namespace Brivelin.CyCatalog
 				}
 
 				subDirectories[2] = value;
+				subDirectoriesLastAccessed[2] = String.Empty;
 
 				if (currentCategory == CatalogCategoryType.Materials)
 				{
@@ -348,6 +351,7 @@ namespace Brivelin.CyCatalog
 				}
 
 				subDirectories[6] = value;
+				subDirectoriesLastAccessed[6] = String.Empty;
 
 				if (currentCategory == CatalogCategoryType.Graphics2D)
 				{
@@ -376,6 +380,7 @@ namespace Brivelin.CyCatalog
 				}
 
 				subDirectories[8] = value;
+				subDirectoriesLastAccessed[8] = String.Empty;
 
 				if (currentCategory == CatalogCategoryType.AECElements)
 				{
@@ -1167,7 +1172,7 @@ namespace Brivelin.CyCatalog
 				}
 
 				// finde heraus ob der ComboBox-Tool korrekt bestueckt ist
-				if (_databaseCatalogFilterResetter == null)
+				if (searchTypeProductItem.Tag == null)
 				{
 					searchTypeProductItem.DataValue = "Products"; searchTypeProductItem.DisplayText = ResourceHelper.GetString("Product Search"); searchTypeProductItem.Tag = "ProductIndex"; // key of method for UI
 					//
@@ -1546,6 +1551,10 @@ namespace Brivelin.CyCatalog
 			while (_listViewDataBase.LargeImageList.Images.Count > Enum.GetValues(typeof(ProducerCatImageIndex)).Length)
 			{
 				_listViewDataBase.LargeImageList.Images.RemoveAt(_listViewDataBase.LargeImageList.Images.Count - 1);
+			}
+			while (_listViewDataBase.SmallImageList.Images.Count > Enum.GetValues(typeof(ProducerCatImageIndex)).Length)
+			{
+				_listViewDataBase.SmallImageList.Images.RemoveAt(_listViewDataBase.SmallImageList.Images.Count - 1);
 			}
 
 			// insert new Thumbnails
