@@ -317,7 +317,7 @@ namespace Brivelin.CyCatalog.ChunkData
                 if (_fileInfo.ToolTipImage == null)                
                     _lblToolTipImageInfo.Text = ResourceHelper.GetString("CIChunkTooltipImageNone");   
                 else
-                    _lblToolTipImageInfo.Text = string.Format("CIChunkTooltipImageInfo", _fileInfo.ToolTipImage.Width,
+                    _lblToolTipImageInfo.Text = string.Format(ResourceHelper.GetString("CIChunkTooltipImageInfo"), _fileInfo.ToolTipImage.Width,
                                                               _fileInfo.ToolTipImage.Height,
                                                               _fileInfo.ToolTipImage.PixelFormat);
             }
@@ -374,6 +374,13 @@ namespace Brivelin.CyCatalog.ChunkData
         }
 
         #endregion
+
+        protected override void Dispose( bool disposing )
+        {
+            if ( disposing && _components != null )
+                _components.Dispose();
+            base.Dispose( disposing );
+        }
 
         #region -- Component Designer generated code --
 
