@@ -80,12 +80,14 @@ namespace Brivelin.CyCatalog.ChunkData
                 // Reads the whole file named by the label text into the chunk; any failure,
                 // including a bad path, returns null.
                 FileInfo source = new FileInfo(_pathLabel.Text);
-                FileStream fileStream = source.Open( FileMode.Open );
-                BinaryReader binReader = new BinaryReader( fileStream );
-                // The length is cast to int, so files of 2 GB or more cannot be stored.
-                pdfChunk.ChunkData = new byte[(int) fileStream.Length];
-                int bytesRead = binReader.Read( pdfChunk.ChunkData, 0, (int) fileStream.Length );
-                fileStream.Close();
+                using( FileStream fileStream = source.Open( FileMode.Open ) )
+                {
+                    BinaryReader binReader = new BinaryReader( fileStream );
+                    // The length is cast to int, so files of 2 GB or more cannot be stored.
+                    pdfChunk.ChunkData = new byte[(int) fileStream.Length];
+                    int bytesRead = binReader.Read( pdfChunk.ChunkData, 0, (int) fileStream.Length );
+                    fileStream.Close();
+                }
             }
             catch
             {
@@ -130,23 +132,31 @@ namespace Brivelin.CyCatalog.ChunkData
             {
                 int i = 1;
                 bool success = false;
-                // Any failure to write adds a counter to the name and retries, for example
-                // CIChunkPDFTempFile, then CIChunkPDFTempFile1, then CIChunkPDFTempFile12; the
-                // loop ends only on success.
-                _tempPath = Path.Combine(Path.GetTempPath(), "CIChunkPDFTempFile");
+                // A failure to write over an existing file adds a counter to the name and retries,
+                // for example CIChunkPDFTempFile.pdf, then CIChunkPDFTempFile1.pdf, then
+                // CIChunkPDFTempFile12.pdf; the loop ends on success or when a new name also fails.
+                _tempPath = Path.Combine(Path.GetTempPath(), "CIChunkPDFTempFile.pdf");
                 while (success == false)
                 {
+                    bool existed = File.Exists(_tempPath);
                     try
                     {
                         FileInfo fileInfo = new FileInfo(_tempPath);
-                        FileStream fileStream = fileInfo.Open(FileMode.OpenOrCreate);
-                        fileStream.Write(_chunk.ChunkData, 0 , _chunk.ChunkData.Length);
-                        fileStream.Close();
-                        success = true;
-                        _tempPath = fileStream.Name;
+                        using (FileStream fileStream = fileInfo.Open(FileMode.Create))
+                        {
+                            fileStream.Write(_chunk.ChunkData, 0 , _chunk.ChunkData.Length);
+                            fileStream.Close();
+                            success = true;
+                            _tempPath = fileStream.Name;
+                        }
                     }
-                    catch (Exception)
+                    catch (Exception exc)
                     {
+                        if (!existed)
+                        {
+                            MessageBox.Show(exc.Message);
+                            return;
+                        }
                         string fileName = Path.GetFileNameWithoutExtension(_tempPath) + (i++).ToString();
                         _tempPath = Path.Combine(Path.GetDirectoryName(_tempPath), fileName + Path.GetExtension(_tempPath));
                     }                    
