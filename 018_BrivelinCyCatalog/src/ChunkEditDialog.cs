@@ -103,7 +103,8 @@ namespace Brivelin.CyCatalog
 		{
 			// Load the preview model
 			mObjectNode = mPreview.AddObject(mObjectPath);
-			mObjectNode.HardCenterObject();
+			if (mObjectNode != null)
+				mObjectNode.HardCenterObject();
 			mPreview.CurrentObject = mObjectNode;
 			mPreview.ShowAll();
 
@@ -228,11 +229,19 @@ namespace Brivelin.CyCatalog
 				}
 			}
 
+			if (mObjectNode == null)
+				return;
+
 			// Apply the transform to geometry
 			mObjectNode.ApplyTransformToGeometry();
 
 			// Save it out
 			bool result2 = this.mPreview.SaveObject(mObjectNode, mObjectPath);
+			if (!result2)
+			{
+				Logging.Log(this, "OnFinishingDialog", mObjectPath, LoggingType.Error);
+				e.Cancel = true;
+			}
 
 		}
 
@@ -701,7 +710,7 @@ namespace Brivelin.CyCatalog
             this.mCenterViewButton.ImageSize = new System.Drawing.Size(32, 32);
             this.mCenterViewButton.Name = "mCenterViewButton";
             this.mToolTip.SetToolTip(this.mCenterViewButton, resources.GetString("mCenterViewButton.ToolTip"));
-            this.mCenterViewButton.Click += new System.EventHandler(this.ZRotateButtonClicked);
+            this.mCenterViewButton.Click += new System.EventHandler(this.CenterViewClicked);
             // 
             // mZRotateButton
             // 
@@ -711,13 +720,13 @@ namespace Brivelin.CyCatalog
             this.mZRotateButton.ImageSize = new System.Drawing.Size(32, 32);
             this.mZRotateButton.Name = "mZRotateButton";
             this.mToolTip.SetToolTip(this.mZRotateButton, resources.GetString("mZRotateButton.ToolTip"));
-            this.mZRotateButton.Click += new System.EventHandler(this.XYRotateButtonClicked);
+            this.mZRotateButton.Click += new System.EventHandler(this.ZRotateButtonClicked);
             // 
             // mXYRotateButton
             // 
             resources.ApplyResources(this.mXYRotateButton, "mXYRotateButton");
             this.mXYRotateButton.Name = "mXYRotateButton";
-            this.mXYRotateButton.Click += new System.EventHandler(this.CenterViewClicked);
+            this.mXYRotateButton.Click += new System.EventHandler(this.XYRotateButtonClicked);
             // 
             // mDataPage
             // 
