@@ -224,6 +224,9 @@ namespace Brivelin.CyCatalog
             if (cygPreview.CurrentObject != null && !Util.NearEqual(oldZ,newZ))
             {
                 bool ok = cygPreview.SaveObject(cygPreview.CurrentObject,fileName);
+                if (!ok)
+                    MessageBox.Show(this, "The object file could not be saved:\n" + fileName,
+                        Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
 		}
 
