@@ -493,11 +493,10 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                                 }
                             }
                         }
-                        // Nodes are added only when a filter is given. Calling with a null filter
-                        // returns an empty list, unlike the overload that takes a product node.
-                        if (catalogTreeNode != (CatalogTreeNode)null && _Filter != null)
+                        // With a null filter every node found is added, with no text phrase check.
+                        if (catalogTreeNode != (CatalogTreeNode)null)
                         {
-                            if (_Filter.Type == CatalogFilterEnum.Textphrase)
+                            if (_Filter != null && _Filter.Type == CatalogFilterEnum.Textphrase)
                             {
                                 // The text phrase check is a case-insensitive substring test on
                                 // the node's display name.
@@ -621,9 +620,9 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                                 }
                             }
                         }
-                        if (catalogTreeNode != (CatalogTreeNode)null && _Filter != null)
+                        if (catalogTreeNode != (CatalogTreeNode)null)
                         {
-                            if (_Filter.Type == CatalogFilterEnum.Textphrase)
+                            if (_Filter != null && _Filter.Type == CatalogFilterEnum.Textphrase)
                             {
                                 if (!catalogTreeNode.PreviewDescription.ToLower().Contains(_Filter.SearchString.ToLower()))
                                 {
@@ -872,7 +871,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                     // The company file name is the producer folder's name with the extension from
                     // CP.L(16306), placed inside that same folder. GetCompanyNode and
                     // FillCompanyNode build the same path.
-                    string path = Path.Combine(item.RootDirectory, Path.ChangeExtension(Path.GetFileName(item.RootDirectory), CP.L(16306)));
+                    string path = Path.Combine(item.RootDirectory, Path.GetFileName(item.RootDirectory) + CP.L(16306));
                     CatalogTreeNodeProducer cNode = new CatalogTreeNodeProducer();
                     cNode.PreviewDescription = ResourceHelper.GetString(CP.L(9052));
                     cNode.RootDirectory = item.RootDirectory;
@@ -884,9 +883,9 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                         // first child, the element that carries the postal code attribute.
                         bool flag2 = xPathNavigator.MoveToFirstChild();
                         bool flag3 = xPathNavigator.MoveToFirstChild();
-                        // The lower-cased producer name is matched against the search string as it
-                        // is given, so a search string with capital letters never matches here.
-                        if (item.PreviewDescription.ToLower().Contains(_Filter.SearchString))
+                        // The lower-cased producer name is matched against the lower-cased search
+                        // string.
+                        if (item.PreviewDescription.ToLower().Contains(_Filter.SearchString.ToLower()))
                         {
                             cNode.PostalCode = xPathNavigator.GetAttribute(CP.L(16134), "");
                             if ((_Filter.Type & ProducerFilterType.LowerPostalCode) == ProducerFilterType.LowerPostalCode)
@@ -1041,7 +1040,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                     memoryStream = new MemoryStream(Convert.FromBase64String(base64String));
                     if (memoryStream.Length > 0L)
                     {
-                        catalogTreeNodeProducer.LargeIcon = Image.FromStream(memoryStream);
+                        catalogTreeNodeProducer.SmallIcon = Image.FromStream(memoryStream);
                     }
                 }
                 catch (Exception ex)
@@ -1129,10 +1128,9 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                 // string replaced by another before it is joined to the root.
                 catalogTreeNodeProduct.AssemblyDrawingPath = Path.Combine(_RootPath, _DataNode.Current.GetAttribute(this.m_ProductDrawingAttribute, "").Replace(CP.L(16346), CP.L(540)));
                 XPathNavigator xPathNavigator = _DataNode.Current.Clone();
-                // Walks child elements named CP.L(16400), but the loop advances _DataNode.Current
-                // rather than this clone. The clone keeps descending into the first matching child
-                // each time, so the loop ends when no deeper match exists.
-                while (xPathNavigator.MoveToChild(CP.L(16400), ""))
+                // Walks the sibling child elements named CP.L(16400) of the product on this clone.
+                bool more = xPathNavigator.MoveToChild(CP.L(16400), "");
+                while (more)
                 {
                     if (xPathNavigator.MoveToChild(CP.L(16349), ""))
                     {
@@ -1155,8 +1153,9 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                                 stream.Close();
                             }
                         }
+                        xPathNavigator.MoveToParent();
                     }
-                    _DataNode.Current.MoveToNext();
+                    more = xPathNavigator.MoveToNext(CP.L(16400), "");
                 }
                 // Every product node reads the producer's company file again, so building many
                 // products repeats this file access once per product.
