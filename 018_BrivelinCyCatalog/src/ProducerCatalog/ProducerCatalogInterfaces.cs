@@ -434,14 +434,13 @@ namespace Brivelin.CyCatalog.ProducerCatalog
         {
             ArrayList returnList    = new ArrayList();
 
-            // Builds one XPath expression from three fragments, with mediaPath spliced in between
-            // single quotes. A mediaPath containing an apostrophe ends the literal early and
-            // changes or breaks the expression.
+            // Builds one XPath expression from three fragments, with mediaPath inserted as an
+            // XPath string literal.
             string path     = @"SelDoc[../@Langkey='DocName' and @xml:lang = '//@CurrentCulture[../../../../@procatdesigner = " + @"""" + @"true" + @"""]' and ../../@Type ='" + @"medias";
-            string path2	= @"' and SelDoc[../@Langkey='MediaPath' and @xml:lang = '//@CurrentCulture[../../../../@procatdesigner = " + @"""" + @"true" + @"""]' ='";
-            string path3	= @"']]";
+            string path2	= @"' and SelDoc[../@Langkey='MediaPath' and @xml:lang = '//@CurrentCulture[../../../../@procatdesigner = " + @"""" + @"true" + @"""]' =";
+            string path3	= @"]]";
 
-            string selectPath = path + path2 + mediaPath + path3;
+            string selectPath = path + path2 + XPathLiteral(mediaPath) + path3;
 
             // The XML file is re-read on every call, and the result is not cached. Load or XPath
             // errors are logged, and whatever was collected before the error is returned.
@@ -481,6 +480,17 @@ namespace Brivelin.CyCatalog.ProducerCatalog
             }
             else
                 return returnList;
+        }
+
+        private static string XPathLiteral(string value)
+        {
+            if(value == null)
+                value = string.Empty;
+            if(value.IndexOf('\'') < 0)
+                return "'" + value + "'";
+            if(value.IndexOf('"') < 0)
+                return "\"" + value + "\"";
+            return "concat('" + value.Replace("'", "',\"'\",'") + "')";
         }
 
         /// <summary>
@@ -610,11 +620,8 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                         XPathNodeIterator selChildList = langList.Current.Select(_nodePath3 + "'Name' and @xml:lang = '" + Application.CurrentCulture.Name + "']");
                         if(selChildList.MoveNext())
                         {
-                            // This moves the iterator's own current node to its first child
-                            // element. Path is that element's text, and iteration then continues
-                            // from there.
-                            langList.Current.MoveToChild(XPathNodeType.Element);
-                            path = langList.Current.Value;
+                            // Path is the text of the matched Name node.
+                            path = selChildList.Current.Value;
                             ProducerCatalogDesignerInfo info = new ProducerCatalogDesignerInfo();
                             info.Name = name;
                             info.MediaPath = path;
