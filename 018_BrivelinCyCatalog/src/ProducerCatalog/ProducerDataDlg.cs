@@ -164,7 +164,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
 			this.m_lblPhone.Name = "m_lblPhone";
 			this.m_lblPhone.Size = new System.Drawing.Size(43, 13);
 			this.m_lblPhone.TabIndex = 13;
-			this.m_lblPhone.Text = "E-Mail";
+			this.m_lblPhone.Text = "Url";
 			// 
 			// m_lblUrl
 			// 
@@ -444,8 +444,9 @@ namespace Brivelin.CyCatalog.ProducerCatalog
 				this.m_info.Address2 = this.m_eTextBoxAddress2.Text;
 				this.m_info.PostalCode = this.m_eTextBoxPostalCode.Text;
 				this.m_info.Town = this.m_eTextBoxTown.Text;
-				// Throws if no item is selected.
-				this.m_info.Country = this.m_eComboBoxCountry.SelectedItem.ToString();
+				// Keeps the node's country if no item is selected.
+				if (this.m_eComboBoxCountry.SelectedItem != null)
+					this.m_info.Country = this.m_eComboBoxCountry.SelectedItem.ToString();
 
 				this.m_info.Url = this.m_eTextBoxUrl.Text;
 				this.m_info.MailAddress = this.m_eTextBoxMail.Text;
@@ -467,7 +468,10 @@ namespace Brivelin.CyCatalog.ProducerCatalog
       if (dialog.ShowDialog(this) == System.Windows.Forms.DialogResult.OK)
       {
         // Assigned to the node at once, so a new logo is kept even when the dialog is cancelled.
-        m_info.Logo = Image.FromFile (dialog.ChosenFile);
+        using (Image loaded = Image.FromFile (dialog.ChosenFile))
+        {
+          m_info.Logo = new Bitmap (loaded);
+        }
         this.m_ePictureBoxLogo.Image = this.m_info.Logo;
       }
     }
@@ -481,7 +485,10 @@ namespace Brivelin.CyCatalog.ProducerCatalog
       {
         // Loads the tree icon; like the logo, it is written to the node before the dialog
         // finishes.
-        m_info.SmallIcon = Image.FromFile (dialog.ChosenFile);
+        using (Image loaded = Image.FromFile (dialog.ChosenFile))
+        {
+          m_info.SmallIcon = new Bitmap (loaded);
+        }
         this.m_ePictureBoxSmallIcon.Image = this.m_info.SmallIcon;
       }
 
