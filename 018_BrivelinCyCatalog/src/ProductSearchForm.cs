@@ -641,7 +641,7 @@ namespace Brivelin.CyCatalog
 				else if (text.Length > 0)
 				{
 					filter.ID = "";
-                    filter.SearchString = txtDescription.Text;
+                    filter.SearchString = text;
                     filter.Type = CatalogFilterEnum.Textphrase;
 				}
 			}
