@@ -921,9 +921,9 @@ namespace Brivelin.CyMath.Geo2D
             else
             {
                 // move index point
-                Line2   e1 = GetEdge(Util.NormalizeIndex(index - 1, EdgeCount));
+                Line2   e1 = (this.closed || index > 0) ? GetEdge(Util.NormalizeIndex(index - 1, EdgeCount)) : null;
                 Line2   e2 = GetEdge(index);
-                Line2   e3 = GetEdge(Util.NormalizeIndex(index + 1, EdgeCount));
+                Line2   e3 = (this.closed || index < EdgeCount - 1) ? GetEdge(Util.NormalizeIndex(index + 1, EdgeCount)) : null;
 
                 Line2 e = e2.CreateParallel(xy);
 
@@ -1218,7 +1218,11 @@ namespace Brivelin.CyMath.Geo2D
                         if (!result.IsIntersecting)
                         {
                             if (!Vector2.NearEqual(parallel.p2, nextParallel.p1))
+                            {
+                                if (i == c - 3)
+                                    this.points.Add(new Vector2(nextParallel.p2));
                                 continue;
+                            }
 
                             parallel.p2.CopyValuesTo(corner);
                         }
