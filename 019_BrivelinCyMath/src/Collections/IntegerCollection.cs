@@ -51,9 +51,9 @@ namespace Brivelin.CyMath.Collections
 			// A null collection is ignored without an error, unlike the constructors.
 			if(null==intCollection)
 				return;
-			foreach (IntegerObject io in intCollection)
+			for (Int32 i = 0, count = intCollection.Count; i < count; i++)
 			{
-				Int32 ignoredInt = base.List.Add(new IntegerObject(io.Value));
+				Int32 ignoredInt = base.List.Add(new IntegerObject(intCollection[i].Value));
 			}
 		}
 
