@@ -899,10 +899,10 @@ namespace Brivelin.CyMath.Collections
 
         // a point within tolerance of the last kept point is removed;
         // the loop wraps past the start to include the closing points
-        for (int cnt = 0; cnt <= Count + 1; cnt++)
+        for (int cnt = 0; cnt < Count; cnt++)
         {
           // The modulo wraps the index; for example with Count 4 the indices visited are 1, 2, 3,
-          // 0, 1, 2.
+          // 0.
           int curIndex = (cnt + 1) % Count;
           if (Vector2.TestDistanceLower(first, this[curIndex], tolerance))
           {
@@ -928,7 +928,7 @@ namespace Brivelin.CyMath.Collections
     public void RemoveColinearPoints(bool closed, double tolerance)
     {
       Vector2List removalList = new Vector2List();
-      if (closed)
+      if (closed && this.Count > 0)
       {
         // The loop runs Count plus one steps, so index 0 is visited twice and the point where the
         // ring closes is tested against both neighbours.
@@ -1139,6 +1139,8 @@ namespace Brivelin.CyMath.Collections
     /// </summary>
     public void Quicksort()
     {
+      if (this.IsReadOnly)
+        throw new BaseNotSupportedException("ReadOnly");
       // An empty list passes right as -1, so the left-less-than-right test returns at once.
       Quicksort(this._data.Items, 0, this.Count - 1);
     }
