@@ -151,9 +151,8 @@ namespace Brivelin.CyMath.Geo2D
 		/// </returns>
 		public object Clone()
 		{
-			// Clone passes the same center instance to the new circle, so the clone and this
-			// circle share the center vector.
-			return new Circle2(center, radius);
+			// Clone gives the new circle its own copy of the center vector.
+			return new Circle2(new Vector2(center), radius);
 		}
 
 		/// <summary>
