@@ -152,12 +152,14 @@ namespace Brivelin.CyMath.Geo2D
 		/// <returns>Bounding box</returns>
 		public BBox2 GetBBox()
 		{
-			// The box is built around the origin, rotated, and then moved to the center. Rotating
-			// a BBox2 moves only its two corners, so this result is not the tight box of the
-			// rotated ellipse.
-			BBox2 bbox = new BBox2(-this.radiusX, -this.radiusY, this.radiusX, this.radiusY);
+			// The box is built around the origin from the half extents of the rotated ellipse,
+			// and then moved to the center.
+			double cos = Util.Cos(this.angle);
+			double sin = Util.Sin(this.angle);
+			double halfWidth = Math.Sqrt(this.radiusX * cos * this.radiusX * cos + this.radiusY * sin * this.radiusY * sin);
+			double halfHeight = Math.Sqrt(this.radiusX * sin * this.radiusX * sin + this.radiusY * cos * this.radiusY * cos);
 			// Adjust bbox according to the angle of the ellipse
-			bbox.Rotate(this.angle);
+			BBox2 bbox = new BBox2(-halfWidth, -halfHeight, halfWidth, halfHeight);
 			bbox.Translate(this.center);
 			return bbox;
 		}
@@ -200,6 +202,7 @@ namespace Brivelin.CyMath.Geo2D
 		public void Rotate(Vector2 center, double angle)
 		{
 			this.center.Rotate(center, angle);
+			this.angle += angle;
 		}
 		#endregion // IGeo2D implementation
 
