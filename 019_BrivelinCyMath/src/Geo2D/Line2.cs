@@ -602,7 +602,7 @@ namespace Brivelin.CyMath.Geo2D
 				// Line is a point.
 				//
 
-				return new Vector2(point.x, point.y);
+				return new Vector2(p1.x, p1.y);
 			}
 
 			// sqr is reused as the projection parameter t, so the foot is p1 + t*(p2-p1). t is not
@@ -691,7 +691,7 @@ namespace Brivelin.CyMath.Geo2D
 				  + (point.y - p1.y) * (p2.y - p1.y)
 				) / (length * length);
 
-			if (u < -tolerance || u > 1 + tolerance)
+			if (!(u >= -tolerance && u <= 1 + tolerance))
 			{
 				return false;
 			}
