@@ -62,9 +62,9 @@ namespace Brivelin.CyMath.Geo2D
 		{
 			Poly2 poly = GetPolygon();
 
-			// GetPolygon may return null when an element fails to add points, which makes this
-			// check throw.
-			if (!poly.IsValid)
+			// GetPolygon may return null when an element fails to add points; that is treated as
+			// empty.
+			if (poly == null || !poly.IsValid)
 			{
 				// Empty
 				return new BBox2();
