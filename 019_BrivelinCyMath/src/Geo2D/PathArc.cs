@@ -102,11 +102,11 @@ namespace Brivelin.CyMath.Geo2D {
           points.Add(poly.Points[i]);
         }
       } else if(ellipse != null) {
-        // The point at startAngle is first taken relative to the center in the unrotated frame,
-        // then rotated by the ellipse angle. Translating that offset by the current point gives
+        // The point at startAngle is first taken relative to the center in the unrotated frame and
+        // negated, then rotated by the ellipse angle. Translating that offset by the current point gives
         // the center that puts the arc start on p. Rotate must run before Translate.
-        ellipse.Center.x = Util.Cos(startAngle) * ellipse.RadiusX;
-        ellipse.Center.y = Util.Sin(startAngle) * ellipse.RadiusY;
+        ellipse.Center.x = -Util.Cos(startAngle) * ellipse.RadiusX;
+        ellipse.Center.y = -Util.Sin(startAngle) * ellipse.RadiusY;
         ellipse.Center.Rotate(ellipse.Angle);
         ellipse.Center.Translate(p);
         Poly2 poly = ellipse.Discretize(segmentCount, startAngle, sweepAngle);
