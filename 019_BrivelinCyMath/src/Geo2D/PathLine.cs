@@ -68,9 +68,13 @@ namespace Brivelin.CyMath.Geo2D {
     }
 
     public override void Scale(double sx, double sy) {
-      // The length is scaled by the factors weighted by the direction components. For angle 0,
-      // only sx applies. For a 90-degree angle, only sy applies. The angle itself is not changed.
-      length *= Util.Cos(angle) * sx + Util.Sin(angle) * sy;
+      // The direction vector is scaled; its magnitude scales the length and its direction gives
+      // the new angle, so a negative factor mirrors the line. For angle 0, only sx applies. For a
+      // 90-degree angle, only sy applies.
+      double dx = Util.Cos(angle) * sx;
+      double dy = Util.Sin(angle) * sy;
+      length *= Math.Sqrt(dx * dx + dy * dy);
+      angle = Util.Atan2(dy, dx);
     }
   } // class PathLine
 } // namespace Brivelin.CyMath.Geo2D
