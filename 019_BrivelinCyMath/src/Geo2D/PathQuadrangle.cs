@@ -54,10 +54,12 @@ namespace Brivelin.CyMath.Geo2D {
       if(pathContour == null || points.Count != 1) {
         return false;
       }
-      // The bounds are taken from the box's width and height, placed at the anchor as the minimum
-      // corner, even though AddPoints ignores the anchor.
-      Vector2 p = new Vector2(points[points.Count - 1]);
+      // The bounds are taken from the box's width and height, placed at the box's minimum corner,
+      // which replaces the anchor, as AddPoints ignores the anchor.
       BBox2 bb = quadrangle.GetBBox();
+      Vector2 p = new Vector2(bb.min);
+      points.RemoveAt(0);
+      points.Add(new Vector2(p));
       points.Add(new Vector2(p.x + bb.Width, p.y));
       points.Add(new Vector2(p.x + bb.Width, p.y + bb.Height));
       points.Add(new Vector2(p.x, p.y + bb.Height));
