@@ -124,6 +124,8 @@ namespace Brivelin.CyMath.Geo2D {
                 p.x = p.x*sx;
                 p.y = p.y*sy;
             }
+            BBox2 box = this.polygon.GetBBox();
+            this.polygon.Translate(-box.min.x, -box.min.y);
         }
         #endregion
     }
