@@ -49,8 +49,8 @@ namespace Brivelin.CyMath.Geo2D
         }
 
         /// <summary>
-        /// Pieces are appended to the list. Only the last two pieces are split again, and the
-        /// result of each recursive call is ignored. A split that yields fewer than two pieces
+        /// Pieces are appended to the list. Only the last two pieces are split again, and a piece
+        /// that splits further is replaced by its sub-pieces. A split that yields fewer than two pieces
         /// still reports success.
         /// </summary>
         private static bool SplitRecursive(Poly2 contour, Poly2List pieces)
@@ -67,6 +67,14 @@ namespace Brivelin.CyMath.Geo2D
                         Poly2 poly2 = pieces[pieces.Count - 2];
                         bool flag2 = Poly2Splitter.SplitRecursive(poly, pieces);
                         bool flag3 = Poly2Splitter.SplitRecursive(poly2, pieces);
+                        if (flag2)
+                        {
+                            pieces.Remove(poly);
+                        }
+                        if (flag3)
+                        {
+                            pieces.Remove(poly2);
+                        }
                     }
                 }
                 result = flag;
