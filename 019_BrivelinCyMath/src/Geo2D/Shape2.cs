@@ -186,12 +186,12 @@ namespace Brivelin.CyMath.Geo2D {
         /// Creates and returns a new polygon that results from inflating this shape's contour by the specified amount
         /// </summary>
         /// <param name="xy">The radial distance desired</param>
-        /// <returns>A polygon that is this shape's contour displaced along its normals by the specified amount</returns>
+        /// <returns>A polygon that is this shape's contour displaced along its normals by the specified amount, or null if the inflation fails</returns>
         public Poly2 CreateInflatedContour(double xy) {
             Poly2 result = new Poly2(this.contour);
             // The inflation works on a copy, so this shape's contour stays unchanged.
             bool ok = result.Inflate(xy, false, true);
-            return result;
+            return ok ? result : null;
         }
 
         /// <summary>

@@ -246,7 +246,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 				Poly2 inflated = shape.CreateInflatedContour(-profile.Width);
 				// If the profile is too wide for the shape, the outer contour is returned instead,
 				// and CreateSolidOutlines then produces no outline.
-				if (!inflated.IsValid || inflated.IsSelfIntersecting)
+				if (inflated == null || !inflated.IsValid || inflated.IsSelfIntersecting)
 					return (Poly2)shape.Contour.Clone();
 				inflated.Winding = WindingRule.Positive;
 				return inflated;
