@@ -369,9 +369,9 @@ namespace Brivelin.CyMath.Geo2D {
                         Vector2 ML2 = new Vector2(T.x + breadth - rm, T.y);
                         double tm = 0.5 * breadth - (breadth - rm);
                         double alpha = 0;
-                        // A zero tm would make rt/tm divide by zero, so a fixed 45° sweep is used
-                        // instead.
-                        double beta = (tm == 0) ? 0.25 * Math.PI : Util.Atan(rt / tm);
+                        // A zero tm would make rt/tm divide by zero, so the limiting 90° sweep is
+                        // used instead.
+                        double beta = (tm == 0) ? 0.5 * Math.PI : Util.Atan(rt / tm);
                         double delta = beta / N;
                         for (int i = 0; i < N; i++) {
                             poly.AddPoint(new Vector2(ML2.x + Util.Cos(alpha) * rm, ML2.y + Util.Sin(alpha) * rm), (i == 0) ? dm : 0);
