@@ -56,7 +56,7 @@ namespace Brivelin.CyMath.Geo2D {
             if (!Util.NearEqual(bbox.Width, newWidth) || !Util.NearEqual(bbox.Height, newHeight)) {
                 // shape needs to be scaled
                 this.contour.Translate(-bbox.min);
-                this.contour.Scale(newWidth / bbox.Width, newHeight / bbox.Height);
+                this.contour.Scale(bbox.Width == 0.0 ? 1.0 : newWidth / bbox.Width, bbox.Height == 0.0 ? 1.0 : newHeight / bbox.Height);
                 this.contour.Translate(leftBottom);
             }
             else {
