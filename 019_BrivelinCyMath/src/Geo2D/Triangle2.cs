@@ -271,7 +271,7 @@ namespace Brivelin.CyMath.Geo2D
 				// This is half of |AC|·|AB|·sin of the angle between the two edges. The sign comes
 				// from that angle difference. For (0,0),(2,0),(0,2) the angle is π/2 and the area
 				// is 0.5·2·2·1 = 2.
-				double cross = Util.Abs( AC.Angle - AB.Angle );
+				double cross = AC.Angle - AB.Angle;
 				return 0.5 * AC.Length * AB.Length * Util.Sin( cross );
 			}
 		}
