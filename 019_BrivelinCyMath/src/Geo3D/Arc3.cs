@@ -145,8 +145,9 @@ namespace Brivelin.CyMath.Geo3D
 			: this(center, r1, r2, p1, p2, normal)
 		{
 			// The angle is set after the chained constructor has already called CalculateAngles
-			// with angle zero, so start and sweep angles are not recomputed for phi.
+			// with angle zero, so start and sweep angles are recomputed here for phi.
 			this.angle = phi;
+			CalculateAngles();
 		} // Arc3(center, radiusX, radiusY, startPoint, endPoint, normal, angle)
 
 		/// <summary>
@@ -272,7 +273,7 @@ namespace Brivelin.CyMath.Geo3D
 			// rotating about itself would leave it unchanged anyway.
 			if (!this.normal.NearEqual(axis))
 			{
-				this.normal.Rotate(center, axis, sinAngle, cosAngle);
+				this.normal.Rotate(new Vector3(0, 0, 0), axis, sinAngle, cosAngle);
 				// Normalizing removes length drift from the rotation; the returned length is not
 				// used.
 				double l = this.normal.Normalize();
