@@ -269,9 +269,10 @@ namespace Brivelin.CyMath.Geo3D
 		{
 			if ((flags & UserValidationFlags.ZeroSize) != 0)
 			{
-				// Depth along y is not checked, so a box flat only in y passes this test.
+				// A box flat along any single axis fails this test.
 				if ((min.NearEqual(max) == true)
 					|| (Brivelin.CyMath.Util.NearZero(this.Width) == true)
+					|| (Brivelin.CyMath.Util.NearZero(this.Depth) == true)
 					|| (Brivelin.CyMath.Util.NearZero(this.Height) == true))
 				{
 					if (showUserMessage)
