@@ -156,7 +156,7 @@ namespace Brivelin.CyMath.Geo3D
 			// here.
 			if (!this.normal.NearEqual(axis))
 			{
-				this.normal.Rotate(center, axis, sinAngle, cosAngle);
+				this.normal.Rotate(new Vector3(0, 0, 0), axis, sinAngle, cosAngle);
 			}
 
 		} // Rotate(center, axis, angle)
@@ -244,15 +244,16 @@ namespace Brivelin.CyMath.Geo3D
 		public Poly3 Discretize(int numberOfSegments)
 		{
 			Plane plane = new Plane(this.normal, 0.0);
-			// The plane through the origin maps the center into 2D with its offset kept; the
-			// inverse maps the polygon back.
+			// The circle is built around the origin in the plane through the origin; the
+			// inverse maps the polygon back and it is then moved to the center.
 			Matrix4 p2d = plane.CreateInverseMatrix();
 
 			Geo2D.Circle2 c2 = new Geo2D.Circle2(
-				new Vector2(this.center.Transformed(p2d)),
+				new Vector2(new Vector3(0, 0, 0)),
 				this.radius);
 			Poly3 d = new Poly3(c2.Discretize(numberOfSegments));
 			d.Transform(p2d.Inverse());
+			d.Translate(this.center);
 			return d;
 		} // Discretize(numberOfSegments)
 
