@@ -263,11 +263,10 @@ namespace Brivelin.CyMath.Geo3D
 		/// <returns>The composed hash code</returns>
 		public override int GetHashCode()
 		{
-			// The hash uses the lists' own hash codes, so two results that compare equal may still
-			// hash differently.
-			return triangleList.GetHashCode()
-				^ rectList.GetHashCode()
-				^ trapezoidList.GetHashCode();
+			// The hash uses only the list counts, since areas are compared with a tolerance.
+			return triangleList.Count
+				^ (rectList.Count << 10)
+				^ (trapezoidList.Count << 20);
 		} // GetHashCode
 
 		/// <summary>
