@@ -56,9 +56,9 @@ namespace Brivelin.CyMath.Geo3D
 			this.radiusX = 0;
 			this.radiusY = 0;
 			this.angle = 0;
-			// This stores the shared unit Z instance rather than a copy, unlike the Circle3
+			// This stores a copy of the shared unit Z instance, like the Circle3
 			// default constructor.
-			this.normal = Vector3.unitZ;
+			this.normal = (Vector3)Vector3.unitZ.Clone();
 		} // Ellipse3()
 
 		/// <summary>
@@ -203,7 +203,7 @@ namespace Brivelin.CyMath.Geo3D
 			// renormalized.
 			if (!this.normal.NearEqual(axis))
 			{
-				this.normal.Rotate(center, axis, sinAngle, cosAngle);
+				this.normal.Rotate(new Vector3(0, 0, 0), axis, sinAngle, cosAngle);
 			}
 
 		} // Rotate(center, axis, angle)
