@@ -422,6 +422,8 @@ namespace Brivelin.CyMath.Geo3D
             result.p1.y = this.p1.y + disty;
             result.p2.x = this.p2.x + distx;
             result.p2.y = this.p2.y + disty;
+            result.p1.z = this.p1.z;
+            result.p2.z = this.p2.z;
         }
 
         ///<summary>
