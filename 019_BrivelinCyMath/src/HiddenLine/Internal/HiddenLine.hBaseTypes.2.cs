@@ -838,7 +838,7 @@ namespace Brivelin.CyMath.HiddenLine.Tools
 
 				// Each edge adds at most one point to a path, so the path can never be longer than
 				// the number of edges plus one.
-				int[] _Hmap = new int[m_points.Count * 2];
+				int[] _Hmap = new int[m_edges.Count + 1];
 
 				Poly2List _polys = new Poly2List();
 
@@ -848,7 +848,7 @@ namespace Brivelin.CyMath.HiddenLine.Tools
 					int j = 0;
 					// _count[_i] shrinks while the trace runs, so the loop re-reads it and each
 					// remaining edge starts a new polyline.
-					for (; j < _count[_i]; j++)
+					for (; j < _count[_i]; )
 					{
 						int _kf = 0;
 						this.TracePolyLine(_i, _segments[_i][j], ref _segments, ref _count, ref _kf, ref _Hmap);
