@@ -172,9 +172,10 @@ namespace Brivelin.CyMath.Internal
 			if (this.polygon.Contours[0].Points[0] == this.polygon.Contours[0].Points[1])
 			{
 				this.polygon.Contours[0].Points[1] = point;
+				return;
 			}
-			// Not exclusive with the check above: the second point fills slot 1 and then returns
-			// here, because slot 2 still equals point 0.
+			// Reached only once slot 1 is filled: the next point fills slot 2 while it still
+			// equals point 0.
 			if (this.polygon.Contours[0].Points[0] == this.polygon.Contours[0].Points[2])
 			{
 				this.polygon.Contours[0].Points[2] = point;
