@@ -423,10 +423,10 @@ namespace Brivelin.CyMath.Interpolation
 				{
 					// Converts the running total back into an offset within the span that was
 					// found. For example, spans of 3 and 5 with distance 4 give total 8, then 4 -
-					// 8 + 5 = 1, so percent = 1/5. A zero-length span gives a division by zero.
+					// 8 + 5 = 1, so percent = 1/5. A zero-length span uses percent 0.
 					distance -= arcLength;
 					distance += linearIntervalSize;
-					percent = (distance / linearIntervalSize);
+					percent = linearIntervalSize > 0.0 ? (distance / linearIntervalSize) : 0.0;
 				}
 
 				return Linear(values.Array[i - 1], values.Array[i], percent);
