@@ -308,9 +308,9 @@ namespace Brivelin.CyMath
                 normal.x = point0.y * (point1.z - point2.z) + point1.y * (point2.z - point0.z) + point2.y * (point0.z - point1.z);
                 normal.y = point0.z * (point1.x - point2.x) + point1.z * (point2.x - point0.x) + point2.z * (point0.x - point1.x);
                 normal.z = point0.x * (point1.y - point2.y) + point1.x * (point2.y - point0.y) + point2.x * (point0.y - point1.y);
-                // The constant is the negated triple product p0·(p1×p2). It equals normal·p0
+                // The constant is the triple product p0·(p1×p2). It equals normal·p0
                 // before scaling, which keeps it consistent with GetDistance.
-                constant = -(point0.x * (point1.y * point2.z - point2.y * point1.z) + point1.x * (point2.y * point0.z - point0.y * point2.z) + point2.x * (point0.y * point1.z - point1.y * point0.z));
+                constant = (point0.x * (point1.y * point2.z - point2.y * point1.z) + point1.x * (point2.y * point0.z - point0.y * point2.z) + point2.x * (point0.y * point1.z - point1.y * point0.z));
                 double norm = normal.Length;
                 // Below this length the points are treated as degenerate.
                 if (norm > 1e-8)
@@ -514,9 +514,9 @@ namespace Brivelin.CyMath
             }
             else if (normal.z < -1e-8)
             {
-                // A normal pointing straight down needs a half turn about X. RotationX(1, 0) takes
+                // A normal pointing straight down needs a half turn about X. RotationX(-1, 0) takes
                 // cos and sin arguments here, by the same pattern as PlanePN.
-                m *= Matrix4.RotationX(1, 0);
+                m *= Matrix4.RotationX(-1, 0);
             }
 
             if (normal.y < -1e-8)
