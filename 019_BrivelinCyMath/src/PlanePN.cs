@@ -522,7 +522,7 @@ namespace Brivelin.CyMath
             {
                 if (normal.z < -1e-8)
                 {
-                    m *= Matrix34.RotationX(1, 0);
+                    m *= Matrix34.RotationX(-1, 0);
                 }
                 // There is an early return, so the final Z half-turn check is skipped for vertical
                 // normals.
