@@ -373,7 +373,7 @@ namespace Brivelin.CyMath {
 			}
 			// Applies the reciprocal of each decomposed scale factor. A zero component gives an
 			// infinite factor.
-			Scale(1.0 / outS.x, 1 / outS.y, 1 / outS.z);
+			PreScale(1.0 / outS.x, 1 / outS.y, 1 / outS.z);
 		}
 		#endregion
 		#region Rotate
