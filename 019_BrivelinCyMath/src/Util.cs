@@ -803,20 +803,20 @@ namespace Brivelin.CyMath {
 			double z1 = Math.Sqrt(1 - y1 * y1);
 			double ecliptDecl = DegreesPerRadian * Math.Atan(y1 / z1);
 			// Right ascension in hours, moved into [0, 24) below.
-			double ecliptRasc = DegreesPerRadian * 24 * Math.Atan(x1 / (cosLambda + z1)) / 360;
+			double ecliptRasc = DegreesPerRadian * 48 * Math.Atan(x1 / (cosLambda + z1)) / 360;
 			if( ecliptRasc < 0 ) {
 				ecliptRasc += 24;
 			}
 
 			//Local siderial time
 			double long2 = -longitude * 360 / (2 * Math.PI);
-			// Floors t. The cast truncates toward zero, so negative values need the extra
+			// Floors the Modified Julian Date. The cast truncates toward zero, so negative values need the extra
 			// decrement.
-			double djd = (int)t;
-			if( djd > t ) {
+			double djd = (int)(d + 51544.5);
+			if( djd > d + 51544.5 ) {
 				djd--;
 			}
-			dfrac = (t - djd) * 24;
+			dfrac = (d + 51544.5 - djd) * 24;
 			double t2 = (djd - 51544.5) / 36525;
 			double tsid = 6.697374558 + 1.0027379093 * dfrac + (8640184.812866 + (0.093104 - 0.0000062 * t2) * t2) * t2 / 3600;
 			// Local sidereal time in hours within [0, 24). Dividing by 15 turns degrees into
