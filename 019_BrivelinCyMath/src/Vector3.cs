@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Globalization;
 using Brivelin.PrilaZo.Configuration;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath.Geo3D;
@@ -186,7 +187,7 @@ namespace Brivelin.CyMath
 
             for (int i = 0; i < tokens.Length; ++i)
             {
-                numbers[i] = Convert.ToDouble(tokens[i]);
+                numbers[i] = Convert.ToDouble(tokens[i], CultureInfo.InvariantCulture);
             }
 
             if (numbers.Length == 3)
@@ -199,9 +200,9 @@ namespace Brivelin.CyMath
 
         public string ValuesToString()
         {
-            // Formatting also uses the current culture, so round-tripping through
-            // InitializeWithString needs a culture that has a point as its decimal separator.
-            return string.Format("{0},{1},{2}", x, y, z);
+            // Formatting uses the invariant culture, matching the parsing in
+            // InitializeWithString, so the round trip does not depend on the current culture.
+            return string.Format(CultureInfo.InvariantCulture, "{0},{1},{2}", x, y, z);
         }
         #endregion
 
@@ -942,12 +943,18 @@ namespace Brivelin.CyMath
             Vector3 axis = v0.CrossProduct(v1);
             double dot = v0.DotProduct(v1);
 
-            // Parallel vectors give the identity. Exactly opposite vectors give dot = -1, so s
-            // becomes 0 and invs is infinite; callers must not rely on this method for a
-            // half-turn.
+            // Parallel vectors give the identity. Opposite vectors give a half-turn about an
+            // axis perpendicular to this vector.
             if (dot >= 1)
             {
                 return Quaternion.identityQuat;
+            }
+
+            if (dot < -1 || Util.NearEqual(dot, -1))
+            {
+                Vector3 perp = v0.Perpendicular();
+                perp.Normalize();
+                return Quaternion.FromAngleAxis(System.Math.PI, perp);
             }
 
             // Half-angle form: s = 2cos(θ/2), so w = cos(θ/2) and the axis, whose length is sin θ,
