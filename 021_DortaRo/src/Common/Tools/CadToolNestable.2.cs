@@ -463,7 +463,7 @@ namespace DortaRo.Common.Tools
                                          new Vector3(-2, 0, -.25));
             // The second pair covers the same rectangle split along the other diagonal, so the
             // band is listed twice with opposite splits.
-            Triangle3 tr3_3 = new Triangle3(new Vector3(-2, 0, -.25),
+            Triangle3 tr3_3 = new Triangle3(new Vector3(2, 0, -.25),
                                             new Vector3(2, 0, .25),
                                             new Vector3(-2, 0, .25));
             Triangle3 tr3_4 = new Triangle3(new Vector3(-2, 0, .25),
