@@ -351,7 +351,7 @@ namespace DortaRo.Common.Tools
       {
         // wenn noch nicht drin: standardmaessig Ersetzen, es sei denn multiSelect==true
         // multiple selection
-        if (this.selectedPln.Count >= this.SelectionCount && multiSelect)
+        if (this.SelectionCount != 0 && this.selectedPln.Count >= this.SelectionCount && multiSelect)
         {
           this.selectedPln.RemoveAt(this.selectedPln.Count - 1);
           this.selectedPln.Add(pln);
