@@ -1037,9 +1037,9 @@ namespace DortaRo.Common.Tools
 
                         if (FlagSet.AnyFlagsSet(theCursorFlags, Cursor3dUniversalFlags.barEleArrowOnEnd))
                         {
-                            // tArrow is declared outside the axis loop, so once it has been
-                            // shortened for a short axis it keeps that value for all later axes in
-                            // the list.
+                            // tArrow is declared outside the axis loop, so it is reset to its
+                            // default for each axis before it may be shortened.
+                            tArrow = 0.2;
                             if (tArrow > tt + .1)
                                 tArrow = 0.3 * tt;
                             // Same layout as the bar body: the block is enlarged by t3 and
@@ -1120,6 +1120,7 @@ namespace DortaRo.Common.Tools
 
                 if (FlagSet.AnyFlagsSet(theCursorFlags, Cursor3dUniversalFlags.barEleArrowOnEnd))
                 {
+                    tArrow = 0.2;
                     if (tArrow > tt + .1)
                         tArrow = 0.3 * tt;
                     // The arrow block uses the same enlarged and recentred placement as in the 3D
