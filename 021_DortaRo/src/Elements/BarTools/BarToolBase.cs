@@ -103,7 +103,7 @@ namespace DortaRo.Elements.BarTools
                 System.Diagnostics.Trace.WriteLine("SetPlumb = " + nrm.ToString());
                 // The edge direction is taken in plane coordinates, so z is ignored and the result
                 // lies in the plane before it is mapped back to world space.
-                Vector3 pd = Vector3.Normalize(new Vector3(-nrm.y, -nrm.x, 0));
+                Vector3 pd = Vector3.Normalize(new Vector3(-nrm.y, nrm.x, 0));
                 ep = (ReferenceplaneMatrix.MultNormalNotNormalize(pd));
             }
             catch {
@@ -158,7 +158,7 @@ namespace DortaRo.Elements.BarTools
                             targetPoint = p4 + vOffset;
                         }
                         else
-                            P3 = new Vector3(refEdge.p1);
+                            P1 = new Vector3(refEdge.p1);
                     }
                     else if (clickStep > 3)
                     {
