@@ -176,7 +176,7 @@ namespace DortaRo.Elements.BarTools
             else
                 Application.StatusbarText = statusText + ResourceHelper.GetString(" Select a single angle. ( Actual: ") + todoText
                     + ResourceHelper.GetString(" )") + ResourceHelper.GetString("Hold shift to select several entities.")
-                    + ResourceHelper.GetString(" )") + ResourceHelper.GetString("Press Enter to end.");
+                    + ResourceHelper.GetString("Press Enter to end.");
         }
 
 
