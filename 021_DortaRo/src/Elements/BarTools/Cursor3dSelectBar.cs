@@ -147,12 +147,12 @@ namespace DortaRo.Elements.BarTools
 			// base cursor is drawn.
 			if (this.Tool is CadToolNestable) {
 				this.lineWidth = 1;
-				// Both Draw_TargetBox and Draw_Boxed depend on the boxed flag, so bar boxes and
-				// picked lines always appear or disappear together.
+				// Draw_TargetBox depends on the boxed flag and Draw_Boxed on the line flag, as in
+				// the 3D pass.
 				if (FlagSet.AnyFlagsSet(this.flags, Cursor3dSelectBarFlags.boxed))
                     this.Draw_TargetBox();
 
-				if (FlagSet.AnyFlagsSet(this.flags, Cursor3dSelectBarFlags.boxed))
+				if (FlagSet.AnyFlagsSet(this.flags, Cursor3dSelectBarFlags.line))
                     this.Draw_Boxed();
 
 				if (FlagSet.AnyFlagsSet(this.flags, Cursor3dSelectBarFlags.plane))
