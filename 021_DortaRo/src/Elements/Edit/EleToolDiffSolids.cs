@@ -198,9 +198,11 @@ namespace DortaRo.Elements.Edit
 				if (count == 1) stool.transparent = true;
 				Document.ToolStack.Push(stool, true);
 			}
-			catch
+			catch (System.Exception ex)
 			{
 				UnselectObjects();
+				MessageBox.Show(ex.Message, this.undoText, MessageBoxButtons.OK, MessageBoxIcon.Error);
+				this.Document.ToolStack.AbortAllTools();
 			}
 		}
 		
