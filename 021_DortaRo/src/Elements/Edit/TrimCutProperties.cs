@@ -84,15 +84,19 @@ namespace DortaRo.Elements.Edit
 		public TrimCutProperties(TrimCutProperties source)
 			: base(source)
 		{
-			// Only the object list is cloned; planes and reference points stay shared with the
+			// The object lists are cloned; planes and reference points stay shared with the
 			// source.
 			if (source.objects != null)
 				objects = source.objects.Clone() as BaseObjectCollList;
+			if (source.objectsBuffer != null)
+				objectsBuffer = source.objectsBuffer.Clone() as BaseObjectCollList;
 			if (source.planes != null)
 				planes = source.planes;
 			if (source.refPoints != null)
 				this.refPoints = source.refPoints;
 			this.freecutting = source.freecutting;
+			this.distance = source.distance;
+			this.changeCuttingSide = source.changeCuttingSide;
 			showChangeSideButton=source.showChangeSideButton;
 		}
 		
