@@ -246,9 +246,9 @@ namespace DortaRo.Elements.MoveAndCopy
                 Vector3 p = CadTool3dUniversal.PerpendicularPoint(axisTool.AxisStart, axisTool.AxisEnd, axisTool.TargetPoint);
                 if (p != null)
                 {
-                    // If the target already lies on the axis, this angle is about zero and the
+                    // If the target already lies on the axis, this distance is about zero and the
                     // drop line is left out.
-                    double d = p.GetAngleTo(axisTool.TargetPoint);
+                    double d = p.GetDistanceTo(axisTool.TargetPoint);
                     if (d > 1e-5)
                         pis.Add(new paintInfo(p, axisTool.TargetPoint, Color.DarkBlue));
                 }
