@@ -16,6 +16,8 @@ namespace DortaRo.Elements.MoveAndCopy
         /// update.
         /// </summary>
         protected Tool3DMoveCopyBase theTool = null;
+
+        private bool offsetsReset = false;
         #endregion   // Member
 
         #region Properties
@@ -55,11 +57,14 @@ namespace DortaRo.Elements.MoveAndCopy
         }
 
         /// <summary>
-        /// Every layout pass resets all three offsets to zero, overriding the designer default of
-        /// 1. This also happens on resize, which discards entered values.
+        /// The first layout pass resets all three offsets to zero, overriding the designer default of
+        /// 1. Later passes, such as on resize, keep entered values.
         /// </summary>
         private void DlgMove_Layout(object sender, LayoutEventArgs e)
         {
+            if (offsetsReset)
+                return;
+            offsetsReset = true;
             b1_NumX.Value = 0.0;
             b2_NumY.Value = 0.0;
             b3_NumZ.Value = 0.0;
