@@ -98,11 +98,13 @@ namespace DortaRo.Elements.MoveAndCopy
 
 		protected virtual void DoStep3()
 		{
-			DlgTranslations dlgTranslations = new DlgTranslations(this);
-			if (dlgTranslations.ShowDialog() == DialogResult.OK)
+			using (DlgTranslations dlgTranslations = new DlgTranslations(this))
 			{
-                base.relMovements = dlgTranslations.RelMovements;
-                base.TransformObjects();
+				if (dlgTranslations.ShowDialog() == DialogResult.OK)
+				{
+	                base.relMovements = dlgTranslations.RelMovements;
+	                base.TransformObjects();
+				}
 			}
 		}
 
