@@ -208,9 +208,13 @@ namespace DortaRo.Elements.MoveAndCopy
                         return Result.Done;
                     v.Normalize();
                     Vector3 zAxis = this.planeNormal;
-                    // Y = Z x X completes a right-handed frame only if the direction lies in the
-                    // plane; this line does not project it onto the plane.
+                    // Y = Z x X completes a right-handed frame; X is then rebuilt as Y x Z so the
+                    // direction is projected onto the plane.
                     Vector3 yAxis = Vector3.CrossProduct(zAxis, v);
+                    if (yAxis.Length < 0.0001)
+                        return Result.Done;
+                    yAxis.Normalize();
+                    v = Vector3.CrossProduct(yAxis, zAxis);
                     Matrix4 newMatrix = new Matrix4();
                     newMatrix.SetCoordinateSystem(rotationCenter, v, yAxis, zAxis);
 
