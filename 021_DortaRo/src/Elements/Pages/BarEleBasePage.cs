@@ -497,7 +497,7 @@ namespace DortaRo.Elements.Pages
                                 {
                                     data.FlangeThickness = data.Height / 3.0;
                                 }
-                                if ((data.WebThickness * 0.99) > data.Width)
+                                if (data.WebThickness > data.Width)
                                 {
                                     data.WebThickness = data.Width * 0.98;
                                 }
