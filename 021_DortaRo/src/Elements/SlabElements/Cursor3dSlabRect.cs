@@ -174,11 +174,10 @@ namespace DortaRo.Elements.SlabElements
                         foreach (Triangle3 tri in triangles)
                         {
                             // Vertices go in reverse order here so the bottom cap faces the other
-                            // way from the top cap. The UVs are taken from the positions in p1,
-                            // p2, p3 order, so they are not reversed with the vertices.
-                            nodeRed.AddVertex(tri.p3, new Vector2(tri.p1.x, tri.p1.y));
+                            // way from the top cap. Each UV is the XY of its own vertex.
+                            nodeRed.AddVertex(tri.p3, new Vector2(tri.p3.x, tri.p3.y));
                             nodeRed.AddVertex(tri.p2, new Vector2(tri.p2.x, tri.p2.y));
-                            nodeRed.AddVertex(tri.p1, new Vector2(tri.p3.x, tri.p3.y));
+                            nodeRed.AddVertex(tri.p1, new Vector2(tri.p1.x, tri.p1.y));
                             nodeRed.AddFace();
                         }
                     }
