@@ -243,8 +243,8 @@ namespace DortaRo.Elements.SlabElements
                 // its length carries any scale of the matrix.
                 Vector3 z = refPlaneMatrix.MultNormalNotNormalize(new Vector3(0, 0, 1));
                 // When the plane is nearly vertical (Z component up to 1e-4), the code falls
-                // through to the plain 0,0,1 vector transformed by the plane. In this mode a null
-                // matrix is not guarded.
+                // through to the 0,0,1 vector scaled by thickness and transformed by the plane.
+                // In this mode a null matrix is not guarded.
                 if (System.Math.Abs(z.z) > 0.0001)
                 {
                     double cosinus = Vector3.DotProduct(verticalVec, z);
@@ -257,6 +257,7 @@ namespace DortaRo.Elements.SlabElements
 
                     }
                 }
+                sweepVec = sweepVec * thickness;
             }
             else
             {
