@@ -248,8 +248,9 @@ namespace DortaRo.Elements.SlabElements
                     }
                 }
             }
-            catch
+            catch (Exception ex)
             {
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }
 
         }
