@@ -46,6 +46,14 @@ namespace Brivelin.PrilaZo.Attributes {
                         Logging.Log(this, "Error resolving resource string. ", ex.Message, LoggingType.ExceptionCaught);
                         result = resourceID;
                     }
+                    catch (TargetInvocationException ex) {
+                        Logging.Log(this, "Error resolving resource string. ", ex.Message, LoggingType.ExceptionCaught);
+                        result = resourceID;
+                    }
+                    catch (TargetException ex) {
+                        Logging.Log(this, "Error resolving resource string. ", ex.Message, LoggingType.ExceptionCaught);
+                        result = resourceID;
+                    }
                     return result;
                 }
                 return resourceID;
