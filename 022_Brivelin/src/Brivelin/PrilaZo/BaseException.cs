@@ -111,12 +111,12 @@ namespace Brivelin.PrilaZo
 			// thrown, so two reads can differ.
 			StringBuilder strBuilder1 = strBuilder.AppendFormat( "Date Time: {0}{1}", DateTime.Now, Environment.NewLine );
 			StringBuilder strBuilder2 = strBuilder.AppendFormat( "Exception Type: {0}{1}", GetType( ), Environment.NewLine );
-			StringBuilder strBuilder4 = strBuilder.AppendFormat( "Calling Assembly Filename: {0}{1}", this.fullName, Environment.NewLine );
+			StringBuilder strBuilder4 = strBuilder.AppendFormat( "Calling Assembly Full Name: {0}{1}", this.fullName, Environment.NewLine );
 			strBuilder.AppendFormat( "Calling Assembly Version: {0}{1}", this.callingAssemblyVersion, Environment.NewLine );
-			StringBuilder strBuilder3 = strBuilder.AppendFormat( "Calling Assembly Filename: {0}{1}", this.lastModifiedTime, Environment.NewLine );
+			StringBuilder strBuilder3 = strBuilder.AppendFormat( "Calling Assembly Last Modified: {0}{1}", this.lastModifiedTime, Environment.NewLine );
 			StringBuilder strBuilder5 = strBuilder.AppendFormat( "Calling Assembly Filename: {0}{1}", this.callingAssemblyFileName, Environment.NewLine );
-			strBuilder.AppendFormat( "Assembly Filename: {0}{1}", this.assemblyFullName, Environment.NewLine );
-			strBuilder.AppendFormat( "Calling Assembly Filename: {0}{1}", this.assemblyFileName, Environment.NewLine );
+			strBuilder.AppendFormat( "Assembly Full Name: {0}{1}", this.assemblyFullName, Environment.NewLine );
+			strBuilder.AppendFormat( "Assembly Filename: {0}{1}", this.assemblyFileName, Environment.NewLine );
 			// base.Message is Exception's raw message. Using this.Message here would recurse into
 			// ToString forever.
 			StringBuilder strBuilder9 = strBuilder.AppendFormat( "Message: {0}{1}", base.Message, Environment.NewLine );
