@@ -136,9 +136,9 @@ namespace Brivelin.PrilaZo
 				CheckableType type = obj as CheckableType;
 				if(type != null)
 				{
-					// Dereferences type.type, so this comparison requires a non-null Type on the
-					// argument.
-					if(type.type.Equals(this.type) && type.checkedState == this.checkedState)
+					// Compares the types null-safely, so an unresolved Type on either side is
+					// allowed.
+					if(object.Equals(type.type, this.type) && type.checkedState == this.checkedState)
 					{
 						return true;
 					}
@@ -158,7 +158,7 @@ namespace Brivelin.PrilaZo
 		{
 			// Combines the same two fields Equals compares, which keeps equal instances hashing
 			// alike.
-			return this.type.GetHashCode() ^ this.checkedState.GetHashCode();
+			return (this.type == null ? 0 : this.type.GetHashCode()) ^ this.checkedState.GetHashCode();
 		}
 		#endregion
 	}
