@@ -33,8 +33,7 @@ namespace Brivelin.PrilaZo.Collections {
         }
         
         /// <summary>
-        /// A deserialization failure is logged and leaves the list holding whatever elements were
-        /// read so far.
+        /// A deserialization failure is logged and the exception is rethrown to the caller.
         /// </summary>
         protected BaseList(SerializationInfo info, StreamingContext context) {
             try {
@@ -48,6 +47,7 @@ namespace Brivelin.PrilaZo.Collections {
             catch (Exception ex) {
                 Logging.Log(this, Resource.ColLib_logSerializationCtor, ex, LoggingType.ExceptionCaught);
                 Logging.LogSerilizationData(this, info, context);
+                throw;
             }
         }
         
