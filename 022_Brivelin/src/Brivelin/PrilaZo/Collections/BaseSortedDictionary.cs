@@ -100,10 +100,11 @@ namespace Brivelin.PrilaZo.Collections
       }
       catch (Exception ex)
       {
-        // Any failure is logged rather than rethrown, so deserialization can yield a partly filled
-        // dictionary with the pairs read so far.
+        // Any failure is logged and then rethrown, so deserialization never yields a partly filled
+        // dictionary.
         Logging.Log(this, A.PC.L(21964), ex, LoggingType.ExceptionCaught);
         Logging.LogSerilizationData(this, info, context);
+        throw;
       }
     }
 
