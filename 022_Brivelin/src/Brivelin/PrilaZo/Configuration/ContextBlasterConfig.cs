@@ -81,7 +81,7 @@ namespace Brivelin.PrilaZo.Configuration {
 		/// </summary>
 		public CyConfig(CyConfig config) : base(config) {			
 			this.m_Path = config.Path;
-			this.m_Categories = config.Categories;
+			this.Categories = config.Categories;
 		}
 
 		private CyConfigCategoryCollection m_Categories;
@@ -196,9 +196,9 @@ namespace Brivelin.PrilaZo.Configuration {
 
 			this.SaveConfigSettings(ms);
 
-			// GetBuffer may be longer than the written data, so only Length bytes are decoded.
-			// Decoding as ASCII turns any non-ASCII byte from the UTF-8 output into '?'.
-			string ret = Encoding.ASCII.GetString(ms.GetBuffer(), 0, (int) ms.Length);
+			// Read back from the start as UTF-8; the reader drops the byte order mark.
+			ms.Position = 0;
+			string ret = new StreamReader(ms, Encoding.UTF8, true).ReadToEnd();
 			ms.Close();
 			return ret;
 		}
@@ -223,7 +223,7 @@ namespace Brivelin.PrilaZo.Configuration {
 		}
 
 		public void TraceCategories() {
-			this.LogItemTree(this.m_Categories);
+			this.LogItemTree(this.Categories);
 		}
 
 		internal void LogItemTree(CyConfigCategoryCollection coll) {
@@ -418,6 +418,7 @@ namespace Brivelin.PrilaZo.Configuration {
 			}
 			catch(Exception ex) {
 				Logging.Log(this, "CyConfig_SaveConvert_Exception", ex.ToString(), LoggingType.ExceptionCaught);
+				throw;
 			}
 
 		}
@@ -685,8 +686,8 @@ namespace Brivelin.PrilaZo.Configuration {
 		/// Parent is shared with the source category.
 		/// </summary>
 		public CyConfigCategory(CyConfigCategory category) : base(category) {
-			this.m_Options = category.Options;
-			this.m_Categories = category.Categories;
+			this.Options = category.Options;
+			this.Categories = category.Categories;
 			this.m_Parent = category.Parent;
 		}
 
@@ -796,7 +797,7 @@ namespace Brivelin.PrilaZo.Configuration {
 		public void WriteEntry(string key, object value) {
 			CyConfigOption opt = this.Options[key, true];
 			if (opt != null) {
-				if (opt.Value != null) {
+				if (opt.Value != value) {
 					opt.Value = value;
 				}
 			}
