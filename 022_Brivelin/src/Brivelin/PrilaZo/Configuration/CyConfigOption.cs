@@ -424,13 +424,13 @@ namespace Brivelin.PrilaZo.Configuration
 						int yPos = data.IndexOf(", Y=");
 						if ((xPos >= 0) && (yPos >= 0))
 						{
-							// The offsets skip the "X=" marker plus one more character and drop
-							// the final character of the text. The same applies to "Y=" through
-							// "Height=" below. Only text framed by one opening and one closing
+							// The offsets skip the "X=" marker and drop the final character of
+							// the text. The same applies to "Y=" through "Height=" below.
+							// Only text framed by one opening and one closing
 							// character, such as "{X=1.5, Y=2}", yields clean numbers. A parse
 							// failure is logged, and the type converter is tried on the whole
 							// text.
-							string xval = data.Substring(xPos + 3, yPos - 3 - xPos);
+							string xval = data.Substring(xPos + 2, yPos - 2 - xPos);
 							string yval = data.Substring(yPos + 4, (data.Length - 1) - 4 - yPos);
 							return new PointF(XmlConvert.ToSingle(xval), XmlConvert.ToSingle(yval));
 						}
@@ -455,10 +455,10 @@ namespace Brivelin.PrilaZo.Configuration
 						int hPos  = data.IndexOf(", Height=");
 						if ( (xPos >= 0) && (yPos >= 0) && (wPos >= 0) && (hPos >= 0) )
 						{
-							string  xVal = data.Substring(xPos + 3, yPos - 3 - xPos);
-							string  yVal = data.Substring(yPos + 3, wPos - 3 - yPos);
-							string  wVal = data.Substring(wPos + 7, hPos - 7 - wPos);
-							string  hVal = data.Substring(hPos + 8, (data.Length - 1) - 8 - hPos);
+							string  xVal = data.Substring(xPos + 2, yPos - 2 - xPos);
+							string  yVal = data.Substring(yPos + 4, wPos - 4 - yPos);
+							string  wVal = data.Substring(wPos + 8, hPos - 8 - wPos);
+							string  hVal = data.Substring(hPos + 9, (data.Length - 1) - 9 - hPos);
 							RectangleF rectf =new RectangleF(XmlConvert.ToSingle(xVal),XmlConvert.ToSingle(yVal),XmlConvert.ToSingle(wVal),XmlConvert.ToSingle(hVal));
 							return rectf;
 						}
@@ -515,9 +515,10 @@ namespace Brivelin.PrilaZo.Configuration
                     return new Matrix(elements[0],elements[1],elements[2],elements[3],elements[4],elements[5]);
 				
 				case CyConfigValueType.SystemDoubleArray:
-					// An empty string still splits into one empty field, and parsing that field
-					// throws. So the length check here only guards against a zero-length split
+					// An empty string is read back as an empty array. The length check here
+					// only guards against a zero-length split
 					// result.
+					if (data.Length == 0) { return new double[0]; }
 					string[] doubleStrings = data.Split(',');
 					if(doubleStrings.Length!=0)
 					{
@@ -531,6 +532,7 @@ namespace Brivelin.PrilaZo.Configuration
 					return null;
 
 				case CyConfigValueType.SystemInt32Array: 
+					if (data.Length == 0) { return new int[0]; }
 					string[] intStrings = data.Split(',');
 					if(intStrings.Length!=0)
 					{
@@ -549,7 +551,7 @@ namespace Brivelin.PrilaZo.Configuration
                     string[] cfgStrings = data.Split(';');
                     if (cfgStrings.Length != 2) { return null; }
                     Type cfgType = Type.GetType(cfgStrings[0]);
-                    if (cfgType != null && !typeof(ICyConfigValueProvider).IsAssignableFrom(cfgType)) { return null; }
+                    if (cfgType == null || !typeof(ICyConfigValueProvider).IsAssignableFrom(cfgType)) { return null; }
                     // The provider type is created through its parameterless constructor, then
                     // filled from the text after the ';'.
                     object cfgValue = Activator.CreateInstance(cfgType);
