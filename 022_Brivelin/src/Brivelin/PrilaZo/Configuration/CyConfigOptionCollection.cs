@@ -52,6 +52,7 @@ namespace Brivelin.PrilaZo.Configuration {
         
         public void Remove(CyConfigOption option) {
             if (this.Contains(option)) {
+                option = this[option.ItemName];
                 // Unhooks with a fresh delegate; this works because delegate removal matches by
                 // target and method, not by instance.
                 option.Changed -= new CyConfigBaseEventHandler(this.OnChanged);
@@ -91,9 +92,22 @@ namespace Brivelin.PrilaZo.Configuration {
                 return this.InnerList[index] as CyConfigOption;
             }
             set {
-                // Replaces the slot directly: no duplicate check, no Parent assignment, no event
-                // hookup and no change flag.
+                // Replaces the slot, unhooking the old option and attaching the new one.
+                CyConfigOption old = this.InnerList[index] as CyConfigOption;
+                CyConfigOption existing = this[value.ItemName];
+                if (existing != null && !object.ReferenceEquals(existing, old)) {
+                    throw new BaseArgumentException(Resource.ConfLib_exItemNameExists + value.ItemName + Resource.ConfLib_exChooseDifName + value.ItemName, Resource.ConfLib_exTitle);
+                }
+                if (old != null) {
+                    old.Changed -= new CyConfigBaseEventHandler(this.OnChanged);
+                }
+                value.Parent = this;
+                value.Changed += new CyConfigBaseEventHandler(this.OnChanged);
                 this.InnerList[index] = value;
+                if (old != null) {
+                    this.OnChanged(this, new CyConfigOptionEventArgs(old, CyConfigBaseAction.Removed));
+                }
+                this.OnChanged(this, new CyConfigOptionEventArgs(value, CyConfigBaseAction.Added));
             }
         }
         
