@@ -74,6 +74,7 @@ namespace Brivelin.PrilaZo.Configuration {
         public void Read(string path) {
             if (!File.Exists(path)) return;
             sections.Clear();
+            lastSection = null;
             StreamReader reader = null;
             try {
                 reader = new StreamReader(path, System.Text.Encoding.Default);
@@ -84,7 +85,8 @@ namespace Brivelin.PrilaZo.Configuration {
                     // treated as one.
                     if (!line.StartsWith("#")) {
                         int p1 = line.IndexOf("[");
-                        if (p1 >= 0) {
+                        int pEq = line.IndexOf("=");
+                        if (p1 >= 0 && (pEq < 0 || pEq > p1)) {
                             p1++;
                             int p2 = line.LastIndexOf("]");
                             // Needs at least one character between the brackets, so "[]" is not a
