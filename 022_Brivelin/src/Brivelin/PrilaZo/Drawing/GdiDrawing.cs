@@ -387,8 +387,8 @@ namespace Brivelin.PrilaZo.Drawing
 		/// </summary>
 		~GdiDrawing()
 		{
-			// The finalizer passes false, but the same restore and release sequence runs, so the
-			// Graphics object is still accessed from the finalizer thread.
+			// The finalizer passes false, so the Graphics object is not accessed from the
+			// finalizer thread.
 			Dispose( false );
 		}
 
@@ -405,11 +405,14 @@ namespace Brivelin.PrilaZo.Drawing
 			if ( !disposed )
 			{
 				// Restore the device context to its state before drawing began
-				// This is the same sequence of events than when the destructor is called.
+				// When the destructor is called, the Graphics object is not touched.
 				SetROP2( hdc , prevDrawingMode );
 				IntPtr originalPen = SelectObject( hdc , guestPen );
 				bool success = DeleteObject( graphicsPen );
-				graphics.ReleaseHdc( hdc );
+				if ( disposing )
+				{
+					graphics.ReleaseHdc( hdc );
+				}
 				this.hdc = IntPtr.Zero;
 				this.graphicsPen = IntPtr.Zero;
 				this.guestPen = IntPtr.Zero;
