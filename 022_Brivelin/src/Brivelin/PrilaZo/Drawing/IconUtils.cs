@@ -31,6 +31,9 @@ namespace Brivelin.PrilaZo.Drawing
 		{
 		}
 
+		[DllImport( "gdi32.dll" )]
+		private static extern int DeleteObject( IntPtr hObject );
+
 		/// <summary>
 		/// Gets an icon for the given path and size using default state attributes.
 		/// Works perfectly with any valid local path.
@@ -310,8 +313,8 @@ namespace Brivelin.PrilaZo.Drawing
 			// FromHbitmap copies the colour bitmap, but it can drop the alpha channel, which is
 			// why the 32-bit case below reads the raw bits instead.
 			Bitmap colorBitmap = Bitmap.FromHbitmap( iconInfo.hbmColor );
-			int iVal = User32Api.DestroyIcon( iconInfo.hbmColor );
-			iVal = User32Api.DestroyIcon( iconInfo.hbmMask );
+			int iVal = DeleteObject( iconInfo.hbmColor );
+			iVal = DeleteObject( iconInfo.hbmMask );
 			Bitmap bmp = null;
 			if ( Image.GetPixelFormatSize( colorBitmap.PixelFormat ) == 32 )
 			{
@@ -320,10 +323,13 @@ namespace Brivelin.PrilaZo.Drawing
 				// The locked bits are wrapped as Format32bppArgb so that the alpha bytes are read
 				// as alpha and not ignored.
 				bmData = colorBitmap.LockBits( rect , System.Drawing.Imaging.ImageLockMode.ReadOnly , colorBitmap.PixelFormat );
-				// This Bitmap uses the locked memory of colorBitmap rather than copying it, so it
-				// depends on that buffer after UnlockBits.
-				bmp = new Bitmap( bmData.Width , bmData.Height ,  bmData.Stride ,
-				                  System.Drawing.Imaging.PixelFormat.Format32bppArgb , bmData.Scan0 );
+				// The wrapping Bitmap uses the locked memory of colorBitmap, so it is copied
+				// into bmp before UnlockBits.
+				using ( Bitmap lockedBitmap = new Bitmap( bmData.Width , bmData.Height ,  bmData.Stride ,
+				                  System.Drawing.Imaging.PixelFormat.Format32bppArgb , bmData.Scan0 ) )
+				{
+					bmp = new Bitmap( lockedBitmap );
+				}
 				colorBitmap.UnlockBits( bmData );
 				bool containsAlpha=false;
 				for ( int x = 0 ; x < bmp.Width ; x++ )
@@ -357,6 +363,7 @@ namespace Brivelin.PrilaZo.Drawing
 				// mask-based transparency is used instead.
 				bmp = icon.ToBitmap();
 			}
+			colorBitmap.Dispose();
 			return bmp;
 		}
 
@@ -414,9 +421,11 @@ namespace Brivelin.PrilaZo.Drawing
 			}
 			if ( phIcon[0] != IntPtr.Zero )
 			{
-				// Icon.FromHandle does not take ownership of the handle, so the extracted HICON is
-				// not destroyed when the Icon is disposed.
-				return ( Icon.FromHandle( phIcon[0] ) );
+				// Icon.FromHandle does not take ownership of the handle, so the icon is cloned and
+				// the extracted HICON is destroyed here.
+				Icon icon = ( Icon )Icon.FromHandle( phIcon[0] ).Clone();
+				User32Api.DestroyIcon( phIcon[0] );
+				return ( icon );
 			}
 			return ( null );
 		}
@@ -516,6 +525,8 @@ namespace Brivelin.PrilaZo.Drawing
 				displayGraphics.DrawImage( iconImage , 8 , 8 );
 			}
 			displayGraphics.Dispose();
+			iconImage.Dispose();
+			icon.Dispose();
 			return ( iconOuterImage );
 		}
 	}
