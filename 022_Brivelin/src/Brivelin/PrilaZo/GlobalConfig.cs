@@ -34,15 +34,16 @@ namespace Brivelin.PrilaZo
         {
             get
             {
-                // Lazily created on first access; the null check is outside the lock, so two
-                // threads arriving together can each build a config.
+                // Lazily created on first access; the null check is repeated inside the lock, so
+                // only one config is built.
                 if (_userConfig == null)
                 {
                     lock (typeof(CyConfig))
                     {
-                        _userConfig = new CyConfig(
-                            ResourceHelper.GetString("defaultConfigFileName"), true 
-                            );
+                        if (_userConfig == null)
+                            _userConfig = new CyConfig(
+                                ResourceHelper.GetString("defaultConfigFileName"), true 
+                                );
                     }
                 }
                 return _userConfig;
@@ -626,7 +627,7 @@ namespace Brivelin.PrilaZo
         }
 
         /// <summary>
-        /// DontSaveUserConfig is set before the file is deleted so the in-memory settings are not
+        /// DontSaveUserConfig is set once the file is deleted so the in-memory settings are not
         /// written back. All exceptions, including a failed delete, are ignored.
         /// </summary>
         public static void ResetUserConfig()
@@ -638,8 +639,8 @@ namespace Brivelin.PrilaZo
                     if (MessageBox.Show(ResourceHelper.GetString("resetUserConfigQuestion"), ResourceHelper.GetString("cyUtil"),
                         MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
                     {
-                        UserConfig.DontSaveUserConfig = true;
                         File.Delete(UserConfig.Path);
+                        UserConfig.DontSaveUserConfig = true;
                         MessageBox.Show(ResourceHelper.GetString("explainConfigFileCouldntLoad"), ResourceHelper.GetString("cyUtil"), MessageBoxButtons.OK, MessageBoxIcon.Information);
                     }
                 }
