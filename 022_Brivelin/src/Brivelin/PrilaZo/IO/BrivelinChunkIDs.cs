@@ -165,6 +165,12 @@ namespace Brivelin.PrilaZo.IO
             if (id == CYG_CHUNK_ID_OPENING_ELEMENT)
                 return true;
 
+            if (id == CYG_CHUNK_ID_OPENING_CONSTRUCTION)
+                return true;
+
+            if (id == CYG_CHUNK_ID_BAR_ARRANGEMENT)
+                return true;
+
 
             return false;
         }
