@@ -71,8 +71,8 @@ public class BrivelinFileTests
         byte[] data = Write(false);
         byte[] chunkDamaged = (byte[])data.Clone();
         chunkDamaged[data.Length - 30] ^= 0xFF;    // inside the last data chunk: its CRC no longer fits
-        // The file CRC the tail holds changed, with the tail chunk's own CRC mended: the chunks are
-        // kept as read, header and tail included.
+        // The file CRC the tail holds changed, with the tail chunk's own CRC mended: the file is
+        // refused, and the chunks stay as read, header and tail included.
         int n = data.Length;
         data[n - 8] ^= 0xFF;
         BitConverter.GetBytes(Crc32.Encode(new ArraySegment<byte>(data, n - 8, 4).ToArray(), 4)).CopyTo(data, n - 4);
@@ -80,7 +80,7 @@ public class BrivelinFileTests
         {
             Assert.False(file.Read(new MemoryStream(chunkDamaged)));
             Assert.False(file.Read(new MemoryStream(new byte[8])));
-            Assert.True(file.Read(new MemoryStream(data)));
+            Assert.False(file.Read(new MemoryStream(data)));
             Assert.Equal(4, file.Chunks.Count);
             Assert.Equal(BrivelinChunkIDs.CYG_CHUNK_ID_FILETAIL, file.Chunks[3].ChunkID);
         }

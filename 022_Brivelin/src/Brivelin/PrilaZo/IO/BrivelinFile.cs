@@ -186,8 +186,9 @@ namespace Brivelin.PrilaZo.IO
 						foreach ( FileChunk containedChunk in cl)
 							Chunks.Insert( containerIndex++, containedChunk);
 					}
+
+					return ( true);
 				}
-				return ( true);
 			}
 			catch ( System.Exception ex)
 			{
@@ -267,7 +268,10 @@ namespace Brivelin.PrilaZo.IO
 							{
 								// roll on error
 								if ( chunk.Write( bw) == false)
-									break;
+								{
+									bw.BaseStream.Position = startPos;
+									return ( false);
+								}
 							}
 
 							// total amount of data written for the file
@@ -508,6 +512,8 @@ namespace Brivelin.PrilaZo.IO
 						if ( fc.ChunkID == BrivelinChunkIDs.CYG_CHUNK_ID_PREVIEW)
 						{
 							System.Drawing.Bitmap bmpRead = DecodePreviewChunk( fc, realLogicalNames);
+							if ( bmpRead != null)
+								bmpRead.Dispose();
 						}
 					}
 					
@@ -515,6 +521,8 @@ namespace Brivelin.PrilaZo.IO
 					bool removeResult = realLogicalNames.Remove( System.Windows.Forms.Application.CurrentCulture.LCID);
 				}
 			}
+
+			cf.Dispose();
 
 			realLogicalNames.Add( System.Windows.Forms.Application.CurrentCulture.LCID, logicalName);
 			
@@ -679,7 +687,9 @@ namespace Brivelin.PrilaZo.IO
 				int vistaIconDataSize = theChunk.ChunkData.Length - ((int)br.BaseStream.Position - startPos);
 				System.IO.MemoryStream vistaIconStream = new System.IO.MemoryStream( br.ReadBytes( vistaIconDataSize));
 				
-				System.Drawing.Bitmap iconData = new System.Drawing.Bitmap( vistaIconStream);
+				System.Drawing.Bitmap iconData;
+				using ( System.Drawing.Bitmap streamBitmap = new System.Drawing.Bitmap( vistaIconStream))
+					iconData = new System.Drawing.Bitmap( streamBitmap);
 
 				// read the trailer
 				uint newFileIdentifier;
