@@ -21,9 +21,10 @@ namespace Brivelin.PrilaZo.IO
 				return null;
         
 			Stream readStream = null;
+			Bitmap img = null;
 			try {
 				readStream = new FileStream(dirFile, FileMode.Open, FileAccess.Read, FileShare.Read);
-				Bitmap img = new Bitmap(dirFile);
+				img = new Bitmap(dirFile);
 				// The 32-bit value at byte offset 2 is taken as the offset of the title text.
 				long bypass = readStream.Seek(2, SeekOrigin.Begin);
 				BinaryReader binRead = new BinaryReader(readStream, Encoding.Default);
@@ -49,6 +50,8 @@ namespace Brivelin.PrilaZo.IO
 			}
 			catch (Exception e) {
 				Logging.Log(null, "Bad things inside this.ReadText ", e.Message, LoggingType.ExceptionCaught);
+				if (img != null)
+					img.Dispose();
 			}
 			finally {
 				if (readStream != null)
