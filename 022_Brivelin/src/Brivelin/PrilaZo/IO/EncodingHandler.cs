@@ -69,7 +69,7 @@ namespace Brivelin.PrilaZo.IO
 				{
 					formatter.Serialize(ms, instance);
 
-					return null != (base64String = System.Convert.ToBase64String(ms.GetBuffer()));
+					return null != (base64String = System.Convert.ToBase64String(ms.GetBuffer(), 0, (int)ms.Length));
 				}
 			}
 			
