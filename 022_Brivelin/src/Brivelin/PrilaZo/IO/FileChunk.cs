@@ -214,6 +214,9 @@ namespace Brivelin.PrilaZo.IO
         /// <returns>A copy of this instance.</returns>
         public virtual Object Clone()
         {
+            if (this._ChunkData == null)
+                return new FileChunk(this._ChunkID);
+
             return new FileChunk(this._ChunkID, this._ChunkData);
         }
 
