@@ -111,13 +111,14 @@ namespace Brivelin.PrilaZo.IO
 		{
 			try
 			{
-				FileStream fin = new FileStream(inputFile, FileMode.Open, FileAccess.Read);
-				CryptoStream cout =
+				using (FileStream fin = new FileStream(inputFile, FileMode.Open, FileAccess.Read))
+				using (CryptoStream cout =
 					new CryptoStream(
 						new FileStream(outputFile, FileMode.Create, FileAccess.Write),
 						this.encryptor, 
 						CryptoStreamMode.Write
-						);
+						))
+				{
 
 				int bs = 4096;
 				byte[] data = new byte[bs];
@@ -134,6 +135,7 @@ namespace Brivelin.PrilaZo.IO
 				fin.Close();
 
 				return true;
+				}
 			}
 			catch (Exception e)
 			{
@@ -153,13 +155,14 @@ namespace Brivelin.PrilaZo.IO
 		{
 			try
 			{
-				FileStream fin = new FileStream(inputFile, FileMode.Open, FileAccess.Read);
-				CryptoStream cout =
+				using (FileStream fin = new FileStream(inputFile, FileMode.Open, FileAccess.Read))
+				using (CryptoStream cout =
 					new CryptoStream(
 						new FileStream(outputFile, FileMode.Create, FileAccess.Write),
 						this.decryptor, 
 						CryptoStreamMode.Write
-						);
+						))
+				{
 
 				int bs = 4096;
 				byte[] data = new byte[bs];
@@ -176,6 +179,7 @@ namespace Brivelin.PrilaZo.IO
 				fin.Close();
 
 				return true;
+				}
 			}
 			catch (Exception e)
 			{
