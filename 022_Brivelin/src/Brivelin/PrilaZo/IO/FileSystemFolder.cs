@@ -315,11 +315,13 @@ namespace Brivelin.PrilaZo.IO
             }
             else
             {
+                object type = specialFolderTypes[folderItem.Name];
+                if (type == null) return;
                 _isVirtual = true;
                 _path = string.Empty;
                 // _isVirtual is already true here, so the setter returns early when the type is
                 // unchanged. In both cases _path ends up empty.
-                SpecialFolderType = (Shell32Api.ShellSpecialFolderType)specialFolderTypes[folderItem.Name];
+                SpecialFolderType = (Shell32Api.ShellSpecialFolderType)type;
             }
         }
         
@@ -398,7 +400,7 @@ namespace Brivelin.PrilaZo.IO
 
         public override int GetHashCode()
         {
-            return _isVirtual.GetHashCode() ^ _path.GetHashCode() ^ _specialFolderType.GetHashCode();
+            return _isVirtual ? _specialFolderType.GetHashCode() : (_path == null ? 0 : StringComparer.CurrentCultureIgnoreCase.GetHashCode(_path));
         }
         #endregion
     }
