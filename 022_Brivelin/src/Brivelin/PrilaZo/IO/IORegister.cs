@@ -69,7 +69,7 @@ namespace Brivelin.PrilaZo.IO
 
 			this._FileDetailsFormat = ResourceHelper.GetString("Format_FileType_Custom_Details");
 
-			this._UnknownFormat = ResourceHelper.GetString("Format_FileType_Custom_Details");
+			this._UnknownFormat = ResourceHelper.GetString("Format_FileType_Custom_Unknown");
 		}
 
 		#endregion
