@@ -209,9 +209,10 @@ namespace Brivelin.PrilaZo.IO
         /// </summary>
         public override int GetHashCode()
         {
-            // The hash uses the guid and exact doubles while Equals uses the looked-up name and a
-            // tolerance, so two instances that are Equal can still hash differently.
-            return (nameGuid.GetHashCode() ^ width.GetHashCode() ^ height.GetHashCode());
+            // The hash uses only the looked-up name, since Equals compares names and compares
+            // sizes with a tolerance, so two instances that are Equal always hash the same.
+            string n = Name;
+            return (n == null) ? 0 : n.GetHashCode();
         }
 
         /// <summary>
@@ -316,6 +317,10 @@ namespace Brivelin.PrilaZo.IO
                         // database and is not affected when the database is cleared below.
                         imageDatabaseFile.ImageDatabase.Add(fileName, (ImageData)imageData.Clone());
                     }
+                }
+                else
+                {
+                    return;
                 }
             }
             else
