@@ -64,7 +64,13 @@ namespace Brivelin.PrilaZo.IO
 				{
 					if (chunk.ChunkID == BrivelinChunkIDs.CYG_CHUNK_ID_IMAGEDB)
 					{
-						this._ImageDatabase = this.ReadImageDatabase(chunk);
+						// A chunk that cannot be decoded keeps the database as it was and fails the
+						// read, so a caller does not write the empty database over the file.
+						ImageDatabase database = this.ReadImageDatabase(chunk);
+						if (database != null)
+							this._ImageDatabase = database;
+						else
+							successState = false;
 					}
 					if (chunk.ChunkID == BrivelinChunkIDs.CYG_CHUNK_ID_STRINGS)
 					{
