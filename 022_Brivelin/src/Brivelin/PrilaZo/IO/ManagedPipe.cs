@@ -233,8 +233,17 @@ namespace Brivelin.PrilaZo.IO
                 throw new InvalidOperationException(ResourceHelper.GetString("IOManagedPipeConnectionsOnlyAllowedForServerTypes"));
 			}
 
-			// The result is not checked, so a failed connect is not reported here.
+			// A failed connect is reported with the Win32 error; a client that connected before
+			// this call, even one that has already closed its end, is treated as connected.
 			int res = Kernel32Api.ConnectNamedPipe(_handle, IntPtr.Zero);
+			if(res == 0)
+			{
+				int err = Marshal.GetLastWin32Error();
+				if(err != 535 && err != 232) // ERROR_PIPE_CONNECTED, ERROR_NO_DATA
+				{
+					throw new Win32Exception(err);
+				}
+			}
 		}
 
 		/// <summary>
