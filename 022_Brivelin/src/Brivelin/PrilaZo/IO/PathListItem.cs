@@ -150,12 +150,14 @@ namespace Brivelin.PrilaZo.IO
 		public String GetRelativePath(String filePath)
 		{
 			if(_path == null || filePath == null) return null;
-			// The prefix test ignores case and does not require a separator boundary, so root
-			// C:\data also matches C:\database\f.
+			// The prefix test ignores case and requires a separator boundary, so root
+			// C:\data does not match C:\database\f.
 			if(filePath.Length < _path.Length) return null;
 			if(String.Compare(filePath.Substring(0, _path.Length), _path, true) == 0)
 			{
 				String relativePath = filePath.Substring(_path.Length, filePath.Length - _path.Length);
+				if(relativePath.Length > 0 && _path.Length > 0 && RemoveLeadingSeperatorChar(relativePath) == relativePath &&
+					RemoveLeadingSeperatorChar(_path.Substring(_path.Length - 1)).Length > 0) return null;
 				// The result is the marker character joined with the remainder, the form
 				// GetAbsolutePath turns back into a full path.
 				return System.IO.Path.Combine( new String(GlobalConfig.RelativePathAsteriskChar, 1), RemoveLeadingSeperatorChar(relativePath));
