@@ -52,9 +52,8 @@ namespace Brivelin.PrilaZo
             // Any exception during replacement returns the input unchanged instead of propagating.
             try
             {
-                // A null input and any string shorter than eight characters both return an empty
-                // string, not the input.
-                if ( s == null || s.Length < 8 )
+                // A null input returns an empty string, not the input.
+                if ( s == null )
                     return("");
 
                 string formattedString = 
@@ -599,8 +598,8 @@ namespace Brivelin.PrilaZo
             set         
             {
                 // The previous image is disposed when a new one is set, so callers must not keep
-                // using an image they have replaced. Assigning the same image again disposes it.
-                if ( this.toolTipImage != null )
+                // using an image they have replaced. Assigning the same image again keeps it.
+                if ( this.toolTipImage != null && this.toolTipImage != value )
                     this.toolTipImage.Dispose();
 
                 this.toolTipImage = value; 
