@@ -23,7 +23,7 @@ namespace Brivelin.PrilaZo.Serialization
 				if (preGen >= 0)
 				{
 					preGen += 2;
-					int postGen = typeName.IndexOf(",");
+					int postGen = typeName.IndexOf("]", preGen);
 					if (postGen >= 0 && postGen >= preGen)
 					{
 						string genericTypename = typeName.Substring(preGen, postGen - preGen);
@@ -57,7 +57,7 @@ namespace Brivelin.PrilaZo.Serialization
 
 					else if (string.Compare(assemblyName, "System.Drawing") == 0)
 						assemblyName += ", Version=1.0.5000.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a";
-					else if (assemblyName.IndexOf(",") < 0)
+					else if (assemblyName.IndexOf(",") < 0 && string.Compare(assemblyName, "System.Management.Hooks") != 0)
 						throw new BaseNotImplementedException(string.Format("Don't know how to modernize, no FourPartName for: {0}", assemblyName));
 				}
 			}
