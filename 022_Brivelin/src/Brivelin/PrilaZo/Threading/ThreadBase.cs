@@ -48,6 +48,11 @@ namespace Brivelin.PrilaZo.Threading
 			{
 				this._.LastStatus = new StatusTickEventArgs(ThreadBaseState.Stopped, StatusTickEventArgs.AbortExit);
 			}
+			catch (System.Exception)
+			{
+				this._.LastStatus = new StatusTickEventArgs(ThreadBaseState.Stopped);
+				throw;
+			}
 			finally
 			{
 				this._.SignalStopAcknowledge.Set();
@@ -78,8 +83,9 @@ namespace Brivelin.PrilaZo.Threading
 		protected	void	FireStatusTick(StatusTickEventArgs args)
 		{
 			this._.LastStatus = args;
-			if (this._FireThis != null)
-				this._FireThis(args);
+			StatusTickHandler handler = this._FireThis;
+			if (handler != null)
+				handler(args);
 		}
 
 		public	abstract	int		Run();
