@@ -55,11 +55,16 @@ namespace Brivelin.PrilaZo.Threading
 				}
 
 				_.ReadLock();
-				if (_.ownerForm != null 
-					&& _.ownerDelegate != null)
-						ThreadSinkBase.DoEvent(_.ownerForm, _.ownerDelegate, args);
-
-				_.ReadRelease();
+				try
+				{
+					if (_.ownerForm != null 
+						&& _.ownerDelegate != null)
+							ThreadSinkBase.DoEvent(_.ownerForm, _.ownerDelegate, args);
+				}
+				finally
+				{
+					_.ReadRelease();
+				}
 
 				// give up rest of this thread-sink's timeslice to give more time to the Controller.
 				System.Threading.Thread.Sleep(0);
