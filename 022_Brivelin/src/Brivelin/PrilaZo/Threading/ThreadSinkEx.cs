@@ -90,10 +90,15 @@ namespace Brivelin.PrilaZo.Threading
 				}
 
 				_.ReadLock();
-				foreach (_OnKey key in _.listenerList)
-					ThreadSinkBase.DoEvent(key.form, key.OnDel, args);
-
-				_.ReadRelease();
+				try
+				{
+					foreach (_OnKey key in _.listenerList)
+						ThreadSinkBase.DoEvent(key.form, key.OnDel, args);
+				}
+				finally
+				{
+					_.ReadRelease();
+				}
 
 				// give up rest of this thread-sink's timeslice to give more time to the Controller.
 				System.Threading.Thread.Sleep(0);
