@@ -266,8 +266,8 @@ namespace Brivelin.PrilaZo
                             token, 
                             localizedName, 
                             factor, 
-                            minDecimalPlaces,
-                            decimalPlaces, 
+                            decimalPlaces,
+                            minDecimalPlaces, 
                             maxDecimalPlaces ) );
 
                         // The last valid description with a factor of exactly 1.0 becomes the
@@ -680,8 +680,9 @@ namespace Brivelin.PrilaZo
 
             if ( unit != null )
             {
-                // Only the presentation description ID is compared.
-                if ( unit.presentationDescID == this.presentationDescID )
+                // Only the unit type and the presentation description ID are compared.
+                if ( unit.type == this.type &&
+                     unit.presentationDescID == this.presentationDescID )
                     return( true );
 
                 return( false );
@@ -693,7 +694,6 @@ namespace Brivelin.PrilaZo
         public override int GetHashCode()
         {
             return( this.type.GetHashCode() ^
-                this.defaultDescID.GetHashCode() ^
                 this.presentationDescID.GetHashCode() );
         }
 
