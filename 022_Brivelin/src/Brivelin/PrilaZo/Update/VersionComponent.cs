@@ -21,7 +21,7 @@ namespace Brivelin.PrilaZo.Update {
 		public VersionComponent(string fileName) {
 			m_fileName = fileName;
 			FileVersionInfo info = FileVersionInfo.GetVersionInfo(fileName);
-			m_version = null;
+			m_version = new VersionInfo(string.Format("{0}.{1}.{2}.{3}", info.FileMajorPart, info.FileMinorPart, info.FileBuildPart, info.FilePrivatePart));
 			m_dtDate = System.IO.File.GetLastWriteTimeUtc(fileName);
 		}
 		
@@ -31,7 +31,7 @@ namespace Brivelin.PrilaZo.Update {
 		/// </summary>
 		public VersionComponent(VersionComponent source) {
 			m_fileName = source.m_fileName;
-			m_version = new VersionInfo(source.m_version);
+			m_version = (source.m_version == null) ? null : new VersionInfo(source.m_version);
 			m_dtDate = source.m_dtDate;
 		}
 		
