@@ -43,7 +43,7 @@ namespace Brivelin.PrilaZo.Update {
 			MemoryStream stream = new MemoryStream();
 			backingStoreSave(stream);
 
-			string data = System.Text.Encoding.ASCII.GetString( stream.GetBuffer() );
+			string data = System.Text.Encoding.ASCII.GetString( stream.ToArray() );
 			stream.Close();
 			return data;
 		}
