@@ -173,7 +173,8 @@ namespace Brivelin.PrilaZo.Update
 			{
 				XmlElement relele = doc.CreateElement("VersionRelease");
 				relele.SetAttribute("Identifier", identifier);
-				relele.SetAttribute("Version", version.ToString());
+				if (version != null)
+					relele.SetAttribute("Version", version.ToString());
 				relele.SetAttribute("Date", XmlConvert.ToString(date, XmlDateTimeSerializationMode.Utc));
 
 				XmlNode chldnode = parentElement.AppendChild(relele);
