@@ -28,8 +28,13 @@ namespace Brivelin.PrilaZo.Win32
 		public static extern int DllGetVersion( ref DLLVERSIONINFO lpdvi );
 
 		// WINAPI  ImageList_Add(HIMAGELIST himl, HBITMAP hbmImage, HBITMAP hbmMask)
-		[DllImport("ComCtl32.dll")]
-		public static extern bool ImageList_Add(IntPtr hImageList, IntPtr hBitmap, IntPtr hMask);
+		[DllImport("ComCtl32.dll", EntryPoint="ImageList_Add")]
+		private static extern int ImageList_AddNative(IntPtr hImageList, IntPtr hBitmap, IntPtr hMask);
+
+		public static bool ImageList_Add(IntPtr hImageList, IntPtr hBitmap, IntPtr hMask)
+		{
+			return ImageList_AddNative(hImageList, hBitmap, hMask) != -1;
+		}
 
 		private ComCtl32Api()	{}
 	}
