@@ -71,7 +71,7 @@ namespace Brivelin.PrilaZo.Win32 {
 			}
 			
 			public Rectangle ToRectangle() {
-				return new Rectangle(Left, Top, Right, Bottom-1);
+				return new Rectangle(Left, Top, Right - Left, Bottom - Top);
 			}
 		}
 		
@@ -79,7 +79,7 @@ namespace Brivelin.PrilaZo.Win32 {
 		/// The fields are declared in the native order, and cbSize comes first.
 		/// </summary>
 		public struct SCROLLINFO {
-			public short	cbSize,
+			public int	cbSize,
 							fMask,
 							nMin,
 							nMax,
