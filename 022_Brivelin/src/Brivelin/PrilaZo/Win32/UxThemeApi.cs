@@ -21,7 +21,7 @@ namespace Brivelin.PrilaZo.Win32 {
 		/// The class string names one or more theme classes, and a zero handle means no theme data
 		/// was opened.
 		/// </summary>
-		[DllImport("uxtheme.dll")]
+		[DllImport("uxtheme.dll", CharSet=CharSet.Unicode)]
 		public static extern IntPtr OpenThemeData(IntPtr hwnd, string classes);
 		/// <summary>
 		/// Each handle from OpenThemeData needs a matching CloseThemeData.
