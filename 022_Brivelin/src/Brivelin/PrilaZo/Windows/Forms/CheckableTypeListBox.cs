@@ -36,6 +36,7 @@ namespace Brivelin.PrilaZo.Windows.Forms
             {
                 if (value == null )
                 {
+                    m_TypeSelection = null;
                     this.Items.Clear();
                     return;
                 }
