@@ -772,7 +772,8 @@ class GridCollectorBase : ConductionTask {
       H("GZ1StartZAnalyse", "TAnalyse");
       H("");
       return true;
-    } catch {
+    } catch (Exception ex) {
+			H(ex.Message);
 			return false;
 		}
 	}
