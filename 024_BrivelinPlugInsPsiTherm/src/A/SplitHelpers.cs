@@ -336,7 +336,7 @@ namespace A
 				MeshEdge current = array[i];
 				if (!current.Equals(edge))
 				{
-					max = Math.Max(max, Math.Abs(current.Element.GetMaxDistance(edge)));
+					max = Math.Max(max, Math.Abs(edge.GetSignedDistance(current.End)));
 				}
 			}
 			return max;
