@@ -220,7 +220,7 @@ namespace A
 						this.point1 = this.CurrentPoint;
 						this.point2 = this.point1 + vector3_;
 					}
-					else
+					else if (this.SnapLine != null)
 					{
 						this.point1 = new Vector3(this.SnapLine.PerpendicularPoint(new Vector2(this.point2)));
 					}
