@@ -311,7 +311,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
             double border = legPros.TextSize * 0.2;
            
             double topY = refLegPoint.y - (border * 0.5) ;
-            double topTextY = refLegPoint.y - (legPros.ColumnHeaderSize * 0.5);
+            double topTextY = refLegPoint.y - (legPros.TextSize * 0.5);
 
 
             for (int i = 0; i < bounds.Count; i++)
