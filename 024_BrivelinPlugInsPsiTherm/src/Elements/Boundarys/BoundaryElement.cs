@@ -471,6 +471,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
                    , FillProperties fp
                    , V2DObjectList v2dList)
         {
+            int segmentsDone = 1;
+
             try
             {
                 // Without a parent a fallback detail element is used, because the lettering
@@ -556,6 +558,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
                     InsertSegmentRepresentation(tm, poly.Points[point1Index], poly.Points[point2Index]
                         , lp, fp
                         , lettering, v2dList);
+                    segmentsDone = i + 1;
                 }
             }
             catch
@@ -569,7 +572,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
                     //
                     //Alle Teilstueck
                     //
-                    for (i = 1; i < poly.Points.Count; i++)
+                    for (i = segmentsDone; i < poly.Points.Count; i++)
                     {
                         int point1Index = i - 1;
                         int point2Index = i;
@@ -951,9 +954,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
             {
                 int point1Index = i - 1;
 
-                // A lettering entry is returned only if the heat-flow list also covers that index.
+                // A lettering entry is returned only if the lettering list covers that index.
                 // Otherwise the entry is empty text.
-                if (point1Index < heatflowList.Count && letteringList != null && letteringList.Count > point1Index)
+                if (letteringList != null && letteringList.Count > point1Index)
                 {
                     strArray[point1Index] = letteringList[point1Index];
                 }
