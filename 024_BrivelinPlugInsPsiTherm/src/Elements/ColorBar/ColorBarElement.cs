@@ -453,8 +453,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
                 double viewStep = def / cntStep;
 
 
-                string txt = "STR_CBTEXTFLOW";
-                YL(L, xx, viewStep, cntStep, def, txt);
+                string txt = ResourceHelper.GetString("STR_CBTEXTFLOW");
+                YL(L, xx, viewStep, cntStep, min, txt);
             }
             else // draw StatePlot
             {
@@ -492,7 +492,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
 
                 viewStep = def / cnt;
 
-                string txt = "STR_CBTEXTPLOT";
+                string txt = ResourceHelper.GetString("STR_CBTEXTPLOT");
                 YL(L, xx, viewStep, cnt, min, txt);
             }
         }
