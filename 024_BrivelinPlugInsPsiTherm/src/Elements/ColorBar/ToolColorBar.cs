@@ -154,9 +154,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
 				// through ParentObj.
 				aec.ParentObj.AddReferenceToSuperelement (aec);
 
-				// viewMan is null when the view manager is not a ViewMan2D; then this line throws
-				// and the catch below logs it, so nothing is inserted.
-				viewMan.ViewVisibilities.SetBaseObjectTypeVisible(typeof(ColorBarElement));
+				// viewMan is null when the view manager is not a ViewMan2D; then the visibility
+				// setting is skipped.
+				if (viewMan != null)
+					viewMan.ViewVisibilities.SetBaseObjectTypeVisible(typeof(ColorBarElement));
 				// View-specific insertion limits the bar to the starting view; otherwise it goes
 				// onto the tool's foil.
 				if (prefersViewSpecific)
