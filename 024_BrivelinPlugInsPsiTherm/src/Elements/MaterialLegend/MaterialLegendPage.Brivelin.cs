@@ -72,7 +72,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
             {
                 this.updatingDialogData = false;
                 Logging.Log(this, ex.StackTrace, LoggingType.Output);
-                return UpdateDialogDataResult.Ok;
+                return UpdateDialogDataResult.Wrong;
             }
         }
         /// <summary>
