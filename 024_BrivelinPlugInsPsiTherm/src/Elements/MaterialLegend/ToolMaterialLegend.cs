@@ -191,7 +191,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.MaterialLegend
                 materialLegendElement.ParentObj.AddReferenceToSuperelement(materialLegendElement);
 
 
-                ((ViewMan)vm2d).ViewVisibilities.SetBaseObjectTypeVisible(typeof(MaterialLegendElement));
+                if (vm2d != null)
+                    ((ViewMan)vm2d).ViewVisibilities.SetBaseObjectTypeVisible(typeof(MaterialLegendElement));
 
                 if (doExclusive)
                 {
