@@ -339,7 +339,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
                 }
 
 
-                PsiAdjustTemperatureDlg dlg = new PsiAdjustTemperatureDlg(props, psiProps.PsiProps);
+                using (PsiAdjustTemperatureDlg dlg = new PsiAdjustTemperatureDlg(props, psiProps.PsiProps))
                 if (dlg.ShowDialog() == DialogResult.OK)
                 {
                     // The dialog's result overrides the surface temperature and turns the factor
@@ -351,8 +351,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
                     this.UpdateDialogData(false);
                 }
             }
-            catch
+            catch (Exception ex)
             {
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }
         }
 
@@ -364,18 +365,21 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
                 if (props == null)
                     return;
 
-                BoundaryDrawPropsDlg dlg = new BoundaryDrawPropsDlg();
-                dlg.SetValuesToDialog(props.LetteringProps);
-
-                if (dlg.ShowDialog() == DialogResult.OK)
+                using (BoundaryDrawPropsDlg dlg = new BoundaryDrawPropsDlg())
                 {
-                    // Writes straight into the LetteringProps object, then refreshes the controls.
-                    dlg.GetValuesFromDialog(props.LetteringProps);
-                    this.UpdateDialogData(false);
+                    dlg.SetValuesToDialog(props.LetteringProps);
+
+                    if (dlg.ShowDialog() == DialogResult.OK)
+                    {
+                        // Writes straight into the LetteringProps object, then refreshes the controls.
+                        dlg.GetValuesFromDialog(props.LetteringProps);
+                        this.UpdateDialogData(false);
+                    }
                 }
             }
-            catch
+            catch (Exception ex)
             {
+                Logging.Log(this, ex.StackTrace, LoggingType.Error);
             }
         }
 
