@@ -200,10 +200,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
 								if(shape2DProperties.FlangeThickness*2.01 > shape2DProperties.Height)
 									shape2DProperties.FlangeThickness = shape2DProperties.Height/3.0;
 					        
-								// A web wider than about 1.01 times the flange width is cut to 98%
-								// of it: with Width 10, a web of 10.2 gives 10.098 > 10 and
+								// A web of about 0.99 times the flange width or more is cut to 98%
+								// of it: with Width 10, a web of 10 gives 10.1 > 10 and
 								// becomes 9.8.
-								if(shape2DProperties.WebThickness*0.99 > shape2DProperties.Width)
+								if(shape2DProperties.WebThickness*1.01 > shape2DProperties.Width)
 									shape2DProperties.WebThickness = shape2DProperties.Width*0.98;
 								break;
 							case 0:
