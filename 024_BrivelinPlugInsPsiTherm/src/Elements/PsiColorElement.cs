@@ -48,6 +48,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 		public PsiColorElement(PsiColorElement source)
 			: base(source)
 		{
+			ownPlot = source.ownPlot;
+			ownDrawFillTransparentFactor = source.ownDrawFillTransparentFactor;
 		}
 
 		/// <summary>
