@@ -77,8 +77,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
 		internal void CalcHeatFlowVectors()
 		{
-			// The plot is created only when neither the flow plot nor the FEM solver exists yet.
-			if (flowPlot == null && femHeat == null)
+			// The plot is created only when the flow plot does not exist yet.
+			if (flowPlot == null)
 			{
 				this.GetFlowPlot();
 			}
