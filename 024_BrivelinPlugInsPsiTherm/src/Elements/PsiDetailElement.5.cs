@@ -95,6 +95,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                         string message = ResourceHelper.GetString(TF.L(18703));
                         string caption = ResourceHelper.GetString(TF.L(771));
                         DialogResult r = MessageBox.Show(message, caption, MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                        this.mesh2D = null;
                         return;
                     }
 				}
@@ -194,6 +195,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                         protoForm2.FillListView();
                         DialogResult resultDialog = protoForm2.ShowDialog();
                     }
+                    protoForm2.Dispose();
                 }
 
 
@@ -443,9 +445,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         }
 
         /// <summary>
-        /// Returns true only when the point lies on an edge of a window polygon. A point strictly
-        /// inside sets the flag but does not return, and that flag also stops further edge tests
-        /// for the rest of that area's contours.
+        /// Returns true when the point lies on a corner or an edge of a window polygon.
         /// </summary>
         private bool PointInWindow(double x, double y)
         {
@@ -467,7 +467,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                                 // Prüfung, ob Punkt im Element ist
                                 if (poly2.IsPointOfPoly(point2d, 0.001) == true)
                                 {
-                                    isPointInside = true;
+                                    return true;
                                 }
 
                                 // Prüfung, ob Punkt auf Kante liegt
