@@ -2641,6 +2641,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 				dest.calcProtocolStrings.Add( s.Clone() as string);
 			}
 			dest.calcMaxCntRefinesPerElement = orig.calcMaxCntRefinesPerElement;
+			dest.calcMaxFiniteElementSize = orig.calcMaxFiniteElementSize;
 			dest.solveType = orig.solveType;
 			//v11
 			dest.calcPsiDeltaTemType = orig.calcPsiDeltaTemType;
@@ -2951,6 +2952,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 				bool bpBoundary = this.pictureBoundary.ReadDefaults( eventArgs);
 				bool bpIsHot = this.pictureIsotherm.ReadDefaults( eventArgs);
 				bool bpHFHot = this.pictureHeatFlow.ReadDefaults( eventArgs);
+
+				//Darstellungsparameters für die Temperaturrandbedingungsvisualisierung
+				this.drawLetteringProps.ReadDefaults( eventArgs);
 			}
 			catch ( Exception ex)
 			{
@@ -3252,7 +3256,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 					if ( i > 1)
 					{
 						//Löschen des Moduscodes falls vorhanden
-						str = m.Remove( i + 2);
+						str = m.Remove( i + 3);
 						str += GetCalcViewTypeName();
 						str += Properties.Resources.PsiDetailProperties_CalcViewTypeName_mm;
 					}
