@@ -155,10 +155,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             foreach (Poly2Ex poly2ex in boundContur)
             {
                 poly2ex.Transform(matrix);
-                // Entries 0 and 5 are the diagonal X and Y scale terms. If either is below -0.999,
+                // Entries 0, 1, 4 and 5 form the 2D linear part. If its determinant is negative,
                 // the transform is treated as a mirror, and the point order is reversed so the
                 // winding direction is restored.
-                if (matrix != null && (matrix[0] < -0.999 || matrix[5] < -0.999))
+                if (matrix != null && (matrix[0] * matrix[5] - matrix[1] * matrix[4]) < 0)
                 {
                     poly2ex.Revert();
                 }
