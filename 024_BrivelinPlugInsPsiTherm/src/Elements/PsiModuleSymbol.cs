@@ -348,7 +348,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 {
                     PsiDetailProperties psiProps = psiDetailElement.PsiProps;
                     // if there are clipped bounds then we need to adapt original element
-                    if (clippedBounds != null)
+                    if (clippedBounds != null && clippedBounds.Count > 0)
                     {
                         if (psiProps.DrawBoundary)
                         {	// add clipped bounds
