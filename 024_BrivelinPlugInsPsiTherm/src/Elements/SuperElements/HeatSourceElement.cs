@@ -1661,7 +1661,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
 		/// Writes the user defaults to the given configuration category.
 		/// </summary>
 		/// <param name="eventArgs">The event data holding the configuration category to write the data to.</param>
-		/// <returns>Always returns <c>false</c>.</returns>
+		/// <returns>Returns <c>true</c> if the defaults has been successfully saved otherwise <c>false</c>.</returns>
 		public bool WriteDefaults(CyDialogDefaultsEventArgs eventArgs)
 		{
 			try
@@ -1692,6 +1692,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
 						if(coption.Value != null)
 							coption.Value = this.WithAutoLettering;
 					}
+
+					return true;
 				}
 
 				return false;
