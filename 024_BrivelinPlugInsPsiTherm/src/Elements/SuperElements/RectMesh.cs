@@ -185,8 +185,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
                // Starting from the longer side divided by maxElem, the size drops in steps of
                // 0.001 until at least maxElem squared cells fit. For example, with dx = 2 and dy =
                // 1: 0.2 gives 10x5 = 50 cells, so the loop shrinks the size until 100 cells fit.
-               // The loop only ends once the count is reached, and each step is a fixed 0.001
-               // regardless of scale.
+               // The loop only ends once the count is reached. Each step is 0.001, or half the
+               // size once the size is 0.001 or less.
                result         = Math.Max(dx, dy)/maxElem;
                int targetVal  = maxElem * maxElem;
                do
@@ -196,7 +196,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
                   elemCount   = nx * ny;
                   if (elemCount < targetVal)
                   {
-                     result  -= 0.001;
+                     result   = result > 0.001 ? result - 0.001 : result / 2.0;
                   }
                }
                while (elemCount < targetVal);
@@ -642,9 +642,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
                {
                   SetWrongNeighbours(poly2Ex, edge);
                   // Only edges with both end nodes on the contour are reported as boundary edges.
-                  // SetWrongNeighbours clears hitObject on corners, so an edge ending at a corner
-                  // is not reported.
-                  if (edge.startNode.hitObject != null && edge.endNode.hitObject != null)
+                  // SetWrongNeighbours clears hitObject on corners, so corners are tested by
+                  // isCorner.
+                  if ((edge.startNode.hitObject != null || edge.startNode.isCorner) &&
+                      (edge.endNode.hitObject != null || edge.endNode.isCorner))
                   {
                      boundaryEdges.Add(edge);
                   }
@@ -833,8 +834,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
                }
             }
          }
-         // Short edges without a neighbour are collapsed first, then short interior edges. Both
-         // lists must be non-empty for either collapse to run.
+         // Short edges without a neighbour are collapsed first, then short interior edges. At
+         // least one list must be non-empty for the collapse to run.
          List<MeshEdge> lastNodesOfLines    = new List<MeshEdge>();
          List<MeshEdge> lessTolerance       = new List<MeshEdge>();
          foreach (MeshElement element in layerNodes)
@@ -854,9 +855,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
                }
             }
          }
-         if (lastNodesOfLines.Count > 0)
+         if (lastNodesOfLines.Count > 0 || lessTolerance.Count > 0)
          {
-            if (lessTolerance.Count > 0)
+            if (lessTolerance.Count > 0 || lastNodesOfLines.Count > 0)
             {
                List<MeshEdge> removed                 = new List<MeshEdge>();
                List<MeshElement> changedElements      = new List<MeshElement>();
@@ -1783,7 +1784,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
             {
                int j = (i + 1) % element.edges.Length;
                MeshEdge edge = element.edges[i];
-               element.edges[j].endNode = edge.startNode;
+               edge.endNode = element.edges[j].startNode;
                edge.startNode.AddEdge(edge);
             }
             element.area = element.GetArea();
@@ -1833,10 +1834,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
                   MeshEdge tempEdge = node.edges[j];
                   node.edges[j] = node.edges[k];
                   node.edges[k] = tempEdge;
-                  // SortNodeEdges rebuilds each element's ring so that edge j starts where edge i
-                  // started; as written, edge j's end node is set to edge i's start node. The node
-                  // collection is rebuilt first, so that the AddEdge calls register edges on the
-                  // shared RectNode instances.
+                  // SortNodeEdges rebuilds each element's ring so that edge i ends where edge j
+                  // starts. The node collection is rebuilt first, so that the AddEdge calls
+                  // register edges on the shared RectNode instances.
                   double tempAngle = angles[j];
                   angles[j] = angles[k];
                   angles[k] = tempAngle;
