@@ -68,6 +68,14 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
 			}
 			try
 			{
+				fillProps = (FillProperties)info.GetValue("fillProps", typeof(FillProperties));
+			}
+			catch
+			{
+				fillProps = null;
+			}
+			try
+			{
 				meshDensity = (eSuperEleMeshDensity)info.GetValue("meshDensity", typeof(eSuperEleMeshDensity));
 			}
 			catch
