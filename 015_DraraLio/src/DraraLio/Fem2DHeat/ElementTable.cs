@@ -90,10 +90,16 @@ namespace DraraLio.Fem2DHeat
         /// <param name="context"></param>
         public void GetObjectData(SerializationInfo info, StreamingContext context)
         {
-            info.AddValue(GI.L(9374), node1);
-            info.AddValue(GI.L(9385), node2);
-            info.AddValue(GI.L(9396), node3);
-            info.AddValue(GI.L(9407), mb);
+            // Only the cnt_elements set slots are written, as the count is read back from the length.
+            int[] n1 = node1, n2 = node2, n3 = node3, m = mb;
+            Array.Resize(ref n1, cnt_elements);
+            Array.Resize(ref n2, cnt_elements);
+            Array.Resize(ref n3, cnt_elements);
+            Array.Resize(ref m, cnt_elements);
+            info.AddValue(GI.L(9374), n1);
+            info.AddValue(GI.L(9385), n2);
+            info.AddValue(GI.L(9396), n3);
+            info.AddValue(GI.L(9407), m);
         }
 
         /// <summary>
