@@ -73,6 +73,7 @@ namespace DraraLio.Fem2DHeat.Plot {
         m.Translate(cx, cy, System.Drawing.Drawing2D.MatrixOrder.Append);
         // TransformPoints on integer Points rounds the scaled corners back to whole pixels.
         m.TransformPoints(pts);
+        m.Dispose();
         if (colorArgb != -1) {
           using (SolidBrush fb3 = new SolidBrush(Color.FromArgb(colorArgb)))
           pm.G.FillPolygon(fb3, pts);

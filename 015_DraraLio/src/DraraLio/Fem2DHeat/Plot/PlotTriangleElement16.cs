@@ -170,6 +170,7 @@ namespace DraraLio.Fem2DHeat.Plot
             scale.Scale(kf, kf, MatrixOrder.Append);
             scale.Translate(centx, centy, MatrixOrder.Append);
             scale.TransformPoints(pts);
+            scale.Dispose();
             pm.G.DrawPolygon(pen, pts);
             } else {
                 Point[] pts = new Point[3];
