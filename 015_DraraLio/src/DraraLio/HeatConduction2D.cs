@@ -196,16 +196,18 @@ namespace DraraLio
     }
     internal void RaiseOnCalculate(MeFemEventArgs args)
     {
-      if (OnCalculate != null)
+      MeFemThermEvents.OnCalculateEventHandler handler = OnCalculate;
+      if (handler != null)
       {
-        OnCalculate(args);
+        handler(args);
       }
     }
     internal void RaiseOnCalculate(string message, object data)
     {
-      if (OnCalculate != null)
+      MeFemThermEvents.OnCalculateEventHandler handler = OnCalculate;
+      if (handler != null)
       {
-        OnCalculate(new MeFemEventArgs(message, this, data));
+        handler(new MeFemEventArgs(message, this, data));
       }
     }
     #region elementstiffnessmatrix

@@ -131,9 +131,13 @@ namespace DraraLio.FemMath
                     Worker.ReportProgress(0, args);
                 }
             }
-            else if (OnCalculate != null)
+            else
             {
-                OnCalculate(args);
+                MeFemThermEvents.OnCalculateEventHandler handler = OnCalculate;
+                if (handler != null)
+                {
+                    handler(args);
+                }
             }
         }
     }

@@ -217,9 +217,13 @@ namespace DraraLio.FemTopology
                 m_worker.ReportProgress(0, new MeFemEventArgs(text, this, tag));
                 System.Windows.Forms.Application.DoEvents();
             }
-            else if (OnCalculateEvent != null)
+            else
             {
-                OnCalculateEvent(new MeFemEventArgs(text, this, tag));
+                MeFemThermEvents.OnCalculateEventHandler handler = OnCalculateEvent;
+                if (handler != null)
+                {
+                    handler(new MeFemEventArgs(text, this, tag));
+                }
             }
         }
         #endregion
