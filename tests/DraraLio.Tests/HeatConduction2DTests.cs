@@ -113,6 +113,26 @@ namespace DraraLio.Tests
         }
 
         [Fact]
+        public void AFixedTemperatureHoldsWhereAConvectionEdgeListedAfterItMeetsIt()
+        {
+            // The wall with its top face under convection (section 3): the top corner at x = 0.3
+            // lies on a fixed edge listed before that top edge.
+            Net2D wall = new Net2D(Net2D.Steps(0, 0.025, D1, 0.0125, D1 + D2), Net2D.Steps(0, 0.1, H),
+                (x, y) => x < D1 ? 1 : 2,
+                (x, y) => x < 1e-9 ? 1 : x > D1 + D2 - 1e-9 ? 2 : y > H - 1e-9 ? 3 : 0);
+            var bc = new Dictionary<int, double[]> { { 1, new[] { 1, 20.0, 0 } }, { 2, new[] { 1, -10.0, 0 } }, { 3, new[] { 3, 1 / 0.13, 20 } } };
+            HeatConduction2D heat = new HeatConduction2D(StiffnessMatrixBase.SolverType.solv_default);
+            wall.Fill(heat, new[] { L1, L2 }, bc);
+            Assert.True(heat.ExternStep005_Solve(), heat.Exception?.ToString());
+            for (int i = 1; i <= heat.CntNodes; i++)
+            {
+                FemVector p = heat.Extern_GetCoordinate(i);
+                if (p[1] < 1e-9) Assert.Equal(20, heat.Extern_GetTemperature(i), 6);
+                if (p[1] > D1 + D2 - 1e-9) Assert.Equal(-10, heat.Extern_GetTemperature(i), 6);
+            }
+        }
+
+        [Fact]
         public void ANetFileThatDoesNotParseIsRefused()
         {
             bool ok;
