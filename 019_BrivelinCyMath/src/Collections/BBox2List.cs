@@ -1013,11 +1013,16 @@ namespace Brivelin.CyMath.Collections {
 			// Adding an empty range does nothing at all, including the uniqueness check.
 			if (count == 0)
 				return;
-			// Checks each incoming item against the current list only, one at a time, before any
-			// are added.
+			// Checks each of the first count incoming items against the current list and against
+			// the items before it in the range, before any are added.
 			if (this._data.IsUnique)
-				for (int i = 0; i < count; ++i)
+				for (int i = 0; i < count; ++i) {
 					this.CheckValueUnique(array[i]);
+					for (int j = 0; j < i; ++j)
+						if (object.ReferenceEquals(array[i], array[j]))
+							throw new BaseNotSupportedException(
+								"Object already present in collection."); //$NON-NLS-1$
+				}
 			if (this._data.Count + count > this._data.Items.Length)
 				this._data.EnsureCapacity(this._data.Count + count);
 			// Copies the first count elements of the source array and ignores any others.
