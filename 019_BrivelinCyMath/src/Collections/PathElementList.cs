@@ -475,7 +475,12 @@ namespace Brivelin.CyMath.Collections
     return;
    if (this._data.IsUnique)
     for (int i = 0; i < count; ++i)
+    {
      this.ThrowIfNotUnique(items[i]);
+     for (int j = 0; j < i; ++j)
+      if (object.ReferenceEquals(items[i], items[j]))
+       throw new BaseNotSupportedException(W.L(8316)); // Collection does not support copies of the same object.
+    }
    if (this._data.Count + count > this._data.Items.Length)
     this._data.EnsureCapacity(this._data.Count + count);
    Array.Copy(items, 0, this._data.Items, this._data.Count, count);
