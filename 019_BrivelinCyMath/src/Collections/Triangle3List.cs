@@ -904,12 +904,16 @@ namespace Brivelin.CyMath.Collections {
                 return;
             }
             if (_data.IsUnique) {
-                // With IsUnique on, the first range elements of array are checked.
-                // Items in the incoming batch are checked only against the existing list, never
-                // against each other, so a batch that holds the same reference twice is added as
-                // is. Any element already present makes the call fail before anything is copied.
+                // With IsUnique on, the first range elements of array are checked, both against
+                // the existing list and against each other. Any duplicate makes the call fail
+                // before anything is copied.
                 for (var i = 0; i < range; i++) {
                     AssertNotContains(array[i]);
+                    for (var j = 0; j < i; j++) {
+                        if ((object) array[j] == (object) array[i]) {
+                            throw new BaseNotSupportedException("notsupported_add");
+                        }
+                    }
                 }
             }
             if (_data.Count + range > _data.Items.Length) {
