@@ -625,11 +625,18 @@ namespace Brivelin.CyMath.Collections
             }
             if( _data.IsUnique )
             {
-                // This scans the first colSize slots of the array, and it does not
-                // compare values within the batch to each other.
+                // This scans the first colSize slots of the array, and it also compares values
+                // within the batch to each other by reference.
                 for( Int32 i = 0; i < colSize; i++ )
                 {
                     VerifyValueDoesNotAlreadyExists( values[i] );
+                    for( Int32 j = 0; j < i; j++ )
+                    {
+                        if( (Object)values[i] == (Object)values[j] )
+                        {
+                            throw new BaseNotSupportedException( Resources.NotSupported_AlreadyExists );
+                        }
+                    }
                 }
             }
             if( ( _data.Count + colSize ) > _data.Items.Length )
