@@ -217,8 +217,8 @@ namespace Brivelin.CyMath.Geo2D
 		/// </returns>
 		public object Clone()
 		{
-			// The clone shares the center vector with this ellipse.
-			return new Ellipse2(center, radiusX, radiusY, angle);
+			// Clone gives the new ellipse its own copy of the center vector.
+			return new Ellipse2(new Vector2(center), radiusX, radiusY, angle);
 		}
 
 		/// <summary>
