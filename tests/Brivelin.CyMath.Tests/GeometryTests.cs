@@ -103,6 +103,47 @@ namespace Brivelin.CyMath.Tests
             Assert.Equal(14.0, length, 6);
         }
 
+        [Fact]
+        public void MovingAnEndEdgeOfAnOpenPolylineKeepsTheOtherEnd()
+        {
+            // Open polyline (0,0)-(10,0)-(10,10): edge 0 moves by 1 and is cut only by edge 1;
+            // its free start stays at x 0 and the far end point does not move.
+            Vector2List pts = new Vector2List();
+            pts.Add(new Vector2(0, 0));
+            pts.Add(new Vector2(10, 0));
+            pts.Add(new Vector2(10, 10));
+            Poly2 poly = new Poly2(pts, false);
+            Assert.True(poly.MoveEdgeParallel(0, 1));
+            Assert.Equal(0.0, poly.Points[0].x, 9);
+            Assert.Equal(1.0, Math.Abs(poly.Points[0].y), 9);
+            Assert.True(poly.Points[1].NearEqual(new Vector2(10, poly.Points[0].y)), poly.Points[1].ToString());
+            Assert.True(poly.Points[2].NearEqual(new Vector2(10, 10)), poly.Points[2].ToString());
+        }
+
+        [Fact]
+        public void EllipticalArcStartsAtTheCurrentPoint()
+        {
+            // Radii 2 and 1, half a turn from 0 in two segments, starting at (5,1): the center is
+            // (3,1), so the arc runs through (3,2) to (1,1).
+            Vector2List points = new Vector2List();
+            points.Add(new Vector2(5, 1));
+            Assert.True(new PathArc(2, 1, 0, 0, Math.PI, 2).AddPoints(points));
+            Assert.Equal(3, points.Count);
+            Assert.True(points[1].NearEqual(new Vector2(3, 2)), points[1].ToString());
+            Assert.True(points[2].NearEqual(new Vector2(1, 1)), points[2].ToString());
+        }
+
+        [Fact]
+        public void MovingACloneLeavesTheOriginalInPlace()
+        {
+            Circle2 circle = new Circle2(new Vector2(1, 2), 3);
+            ((Circle2)circle.Clone()).Translate(10, 0);
+            Assert.True(circle.Center.NearEqual(new Vector2(1, 2)), circle.Center.ToString());
+            Ellipse2 ellipse = new Ellipse2(new Vector2(1, 2), 3, 1);
+            ((Ellipse2)ellipse.Clone()).Translate(10, 0);
+            Assert.True(ellipse.Center.NearEqual(new Vector2(1, 2)), ellipse.Center.ToString());
+        }
+
         static void AddSquare(HiddenLine.HiddenLine hl, double x, double y, double z, string tag)
         {
             Vector3 a = new Vector3(x, y, z), b = new Vector3(x + 2, y, z), c = new Vector3(x + 2, y + 2, z), d = new Vector3(x, y + 2, z);
