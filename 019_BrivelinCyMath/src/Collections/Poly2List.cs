@@ -1049,11 +1049,15 @@ namespace Brivelin.CyMath.Collections
 				return;
 
 			// With IsUnique set, the first count entries are checked against the current
-			// contents. Duplicates within the array itself are
-			// not detected, because IndexOf only searches the existing items.
+			// contents and against each other.
 			if( this._data.IsUnique )
 				for( int i = 0; i < count; i++ )
+				{
 					this.CheckUnique( array[i] );
+					for( int j = 0; j < i; j++ )
+						if( array[j] == array[i] )
+							throw new BaseNotSupportedException( BaseNotSupportedException.ParameterDuplicated );
+				}
 
 			if( this._data.Count + count > this._data.Items.Length )
 				this._data.EnsureCapacity( this._data.Count + count );
