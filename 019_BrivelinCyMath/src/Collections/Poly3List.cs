@@ -643,6 +643,13 @@ namespace Brivelin.CyMath.Collections
 				for (int i = 0; i < itemsCount; ++i)
 				{
 					CheckUniqueness(items[i]);
+					for (int j = 0; j < i; ++j)
+					{
+						if (items[j] == items[i])
+						{
+							throw new BaseNotSupportedException(Strings.ItemWasAlreadyAddedBeforeToUniqueSet);
+						}
+					}
 				}
 			}
 
