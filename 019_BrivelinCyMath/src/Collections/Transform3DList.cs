@@ -539,12 +539,17 @@ private void _AddRange(
 if ( count == 0 )
 	return ;
 
-// With uniqueness on, each incoming item is checked only against the items already stored. Items
-// within the incoming array are not compared with each other.
+// With uniqueness on, each incoming item is checked against the items already stored and against
+// the items before it in the incoming array.
 if ( _data.IsUnique )
 	{
 	for ( int i = 0 ; i < count ; i++ )
+		{
 		_ValidateIsUnique( array [ i ] ) ;
+		for ( int j = 0 ; j < i ; j++ )
+			if ( ( object ) array [ j ] == ( object ) array [ i ] )
+				throw new BaseNotSupportedException( "Argument225" ) ;
+		}
 	}
 
 if ( _data.Count + count > _data.Items.Length )
