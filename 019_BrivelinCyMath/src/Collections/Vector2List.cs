@@ -1200,7 +1200,14 @@ namespace Brivelin.CyMath.Collections
       if (this._data.IsUnique)
       {
         for (int i = 0; i < count; i++)
+        {
           CheckValue(array[i]);
+          for (int j = 0; j < i; j++)
+          {
+            if (array[j] == array[i])
+              throw new BaseNotSupportedException("UniqueExceptions");
+          }
+        }
       }
       // Grows at most once for the whole range, so a large AddRange does not reallocate
       // repeatedly.
