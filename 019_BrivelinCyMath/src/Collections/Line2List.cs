@@ -666,11 +666,14 @@ public class Line2List : ILine2List, ICloneable
 
     if (_data.IsUnique)
 		{
-			// Each value is checked only against items already in this list, not against the
-			// others in the incoming array, so duplicates within the array itself pass.
+			// Each value is checked against items already in this list and against the others
+			// before it in the incoming array.
 			for (int i=0; i < cnt; i++)
 			{
 				InternalValidate(array[i]);
+				for (int j=0; j < i; j++)
+					if (array[j] == array[i])
+						throw new BaseNotSupportedException("The collection already contains an object with this reference.");
 			}
 		}
     // Growth happens once for the whole range, so at most one reallocation per call.
