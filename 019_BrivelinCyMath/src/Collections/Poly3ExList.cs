@@ -648,6 +648,11 @@ namespace Brivelin.CyMath.Collections
          if (_data.IsUnique) {
             for (Int32 i = 0; i < arrayCount; i++) {
                VerifyUnique(array[i]);
+               for (Int32 j = 0; j < i; j++) {
+                  if (array[i] == null ? array[j] == null : array[i].Equals(array[j])) {
+                     throw new NotSupportedException("CollectionIsUnique");
+                  }
+               }
             }
          }
 
