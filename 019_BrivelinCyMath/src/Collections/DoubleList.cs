@@ -479,9 +479,13 @@ public class DoubleList : IdoubleList, IdoubleCollection, IList, ICollection, IE
     private void AddRange(double[] collection, int collectionCount)
     {
         if (collectionCount == 0) return;
-        // Every input is checked before any copy, so a rejected range adds nothing. Only existing
-        // items are compared, so duplicates inside the input itself pass this check.
-        if (this._data.IsUnique) for (int i = 0; i < collectionCount; i++) this.CheckDuplicate(collection[i]);
+        // Every input is checked before any copy, so a rejected range adds nothing. Each input is
+        // compared with the existing items and with the inputs before it.
+        if (this._data.IsUnique) for (int i = 0; i < collectionCount; i++)
+        {
+            this.CheckDuplicate(collection[i]);
+            for (int j = 0; j < i; j++) if (collection[j] == collection[i]) throw new NotSupportedException("Adding duplicates to a DoublePoints set unique.");
+        }
         // Grows once for the whole range instead of once per element.
         if (this._data.Count + collectionCount > this._data.Items.Length)
             this._data.EnsureCapacity(this._data.Count + collectionCount);
