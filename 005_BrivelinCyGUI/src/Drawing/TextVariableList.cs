@@ -1102,11 +1102,18 @@ namespace Brivelin.CyGUI.Drawing
 
 			if (_data.IsUnique)
 			{
-				// Checks each new value only against items that are already stored. Duplicates
-				// inside toAdd itself are not found.
+				// Checks each new value against items that are already stored and against the
+				// values before it in toAdd.
 				for (int i = 0; i < amount; i++)
 				{
 					ThrowIfContains(toAdd[i]);
+					for (int j = 0; j < i; j++)
+					{
+						if (toAdd[i] == toAdd[j])
+						{
+							throw new NotSupportedException(A.KQ.L(7172));
+						}
+					}
 				}
 			}
 
