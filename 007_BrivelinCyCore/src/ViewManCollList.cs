@@ -620,11 +620,18 @@ namespace Brivelin.CyCore .Collections
 			}
 			if ( _data.IsUnique )
 			{
-				// Each item is checked against the list before the copy, so duplicates inside the
-				// incoming batch itself are not caught.
+				// Each item is checked against the list and against the items before it in the
+				// incoming batch, before the copy.
 				for ( int i = 0; i < collectionCount; ++i )
 				{
 					EnsureUnique( collection[i]);
+					for ( int j = 0; j < i; ++j )
+					{
+						if ( collection[i] == null ? collection[j] == null : collection[i].Equals( collection[j] ) )
+						{
+							throw new NotSupportedException( "%A%A_1_%A_%A_1%A_%A%A_0_%A%A%A" );
+						}
+					}
 				}
 			}
 			if ( _data.Count + collectionCount > _data.Items.Length )

@@ -676,11 +676,14 @@ namespace Brivelin.CyCore.Collections
 			{
 				// With IsUnique set, every incoming element is checked against the current list
 				// before anything is copied, so a rejected range leaves the list unchanged.
-				// Duplicates within the incoming range itself are not compared with each other.
+				// Elements within the incoming range are also compared with each other.
 				int len = count;
 				for( int i = 0; i < len; i++ )
 				{
 					CheckNotUnique( array[i] );
+					for( int j = 0; j < i; j++ )
+						if( array[i] == null ? array[j] == null : array[i].Equals( array[j] ) )
+							throw new NotSupportedException( A.A.L( "ENG:CheckNotUnique_Indexes_Not_Support" ) );
 				}
 			}
 

@@ -832,7 +832,12 @@ namespace Brivelin.CyCore.Collections
 			if (_data.IsUnique)
 			{
 				for (int i = 0; i < count; i++)
+				{
 					AssertUnique(items[i]);
+					for (int j = 0; j < i; j++)
+						if (object.ReferenceEquals(items[i], items[j]))
+							throw new NotSupportedException(IUA.L(41024));
+				}
 			}
 			// Growth happens at most once per range, to at least Count plus count.
 			if (_data.Count + count > _data.Items.Length)

@@ -662,9 +662,12 @@ namespace Brivelin.CyCore.Collections {
         {
             if(count == 0) return;
             // Every element is checked against the items already present before anything is
-            // copied, so a rejected range leaves the list unchanged. Duplicates inside the
-            // incoming array itself are not compared with each other.
-            if(_data.IsUnique) {for(int i = 0; i < count; i++) EnsureUnique(array[i]); }
+            // copied, so a rejected range leaves the list unchanged. Items inside the
+            // incoming array are also compared with each other.
+            if(_data.IsUnique) {for(int i = 0; i < count; i++) {
+                EnsureUnique(array[i]);
+                for(int j = 0; j < i; j++) if((object)array[i] == (object)array[j]) throw new NotSupportedException(A.UA.L(41024));
+            } }
             // Capacity grows only when the combined count exceeds it. EnsureCapacity's doubling
             // still applies: 10 items in 16 slots plus 10 more gives 32.
             if (this._data.Count + count > this._data.Items.Length)

@@ -823,14 +823,19 @@ namespace Brivelin.CyCore.Collections
 		private void AddRange( PlugInData[] array, int arrayCount )
 		{
 			// All uniqueness checks finish before any copying, so a duplicate leaves the list
-			// unchanged. They compare only against items already in this list, not against the
-			// other items of the same batch.
+			// unchanged. They compare against items already in this list and against the
+			// earlier items of the same batch.
 			if ( arrayCount == 0 )
 				return;
 
 			if ( _data.IsUnique )
 				for ( int i = 0; i < arrayCount; i++ )
+				{
 					this.EnsureUnique( array[ i ] );
+					for ( int j = 0; j < i; j++ )
+						if ( array[ i ] == null ? array[ j ] == null : array[ i ].Equals( array[ j ] ) )
+							throw new NotSupportedException( "List has unique items." );
+				}
 
 			// A single growth step covers the whole batch, taking the doubled size or the exact
 			// total, whichever is larger.

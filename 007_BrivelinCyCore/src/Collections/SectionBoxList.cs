@@ -225,7 +225,12 @@ namespace Brivelin.CyCore.Collections
 			// range and the list is left as it was.
 			if (this._data.IsUnique)
 				for (int i = 0; i < count; ++i)
+				{
 					this.EnsureUnique( array[i] );
+					for (int j = 0; j < i; ++j)
+						if (array[i] == null ? array[j] == null : array[i].Equals( array[j] ))
+							throw new NotSupportedException(Intl.GetString("ErrorMessages.CannotAddDupeWhenUnique", @"SectionBox"));
+				}
 
 			if (this._data.Count + count > this._data.Items.Length)
 				this._data.EnsureCapacity( this._data.Count + count );

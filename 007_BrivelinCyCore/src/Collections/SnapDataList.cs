@@ -768,7 +768,12 @@ namespace Brivelin.CyCore.Collections
 			if(this._data.IsUnique)
 			{
 				for(int k=0;k<count;k++)
+				{
 					this.EnsureUnqueness(array[k]);
+					for(int j=0;j<k;j++)
+						if((object)array[k]==(object)array[j])
+							throw new NotSupportedException("[Das Element befinden sich bereits die SnapDataein und die Vereinigung es SnapDatas aktiviert.]");
+				}
 			}
 
 			// Growth takes the larger of double the current length and the needed size. For

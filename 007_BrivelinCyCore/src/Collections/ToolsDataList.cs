@@ -644,10 +644,14 @@ namespace Brivelin.CyCore.Collections
 
 			// enforce unique values
 			if ( _data.IsUnique ){
-				// Only items that are already in the list are checked; duplicates within the added
-				// batch are not detected.
-				for ( int i = 0; i < count; i++ )
+				// Items are checked against the list and against the earlier items of the added
+				// batch.
+				for ( int i = 0; i < count; i++ ){
 					VerifyNew( items[i] );
+					for ( int j = 0; j < i; j++ )
+						if ( items[i] == null ? items[j] == null : items[i].Equals( items[j] ) )
+							throw new NotSupportedException( "NotSupported_ListUniqueViolation");
+				}
 			}
 
 			// ensure capacity

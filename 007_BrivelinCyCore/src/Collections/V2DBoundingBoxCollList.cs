@@ -474,6 +474,13 @@ namespace Brivelin.CyCore.Collections
 				for (int i = 0; i < count; i++)
 				{
 					ValidateUnique(array[i]);
+					for (int j = 0; j < i; j++)
+					{
+						if (array[i] == null ? array[j] == null : array[i].Equals(array[j]))
+						{
+							throw new System.NotSupportedException(A.UA.L(41024));
+						}
+					}
 				}
 			}
 			if (_data.Count + count > _data.Items.Length)

@@ -944,12 +944,17 @@ namespace Brivelin.CyCore.Collections
 			if (count == 0)
 				return;
 
-			// Each item is checked only against what is already in this list, before anything is
-			// copied, so a rejected range leaves the list unchanged.
+			// Each item is checked against what is already in this list and the items before it,
+			// before anything is copied, so a rejected range leaves the list unchanged.
 			if (_data.IsUnique)
 			{
 				for (int i = 0; i < count; i++)
+				{
 					CheckUniqueness(array[i]);
+					for (int j = 0; j < i; j++)
+						if (ReferenceEquals(array[i], array[j]))
+							throw new NotSupportedException(UA.L(41024));
+				}
 			}
 
 			// Growth goes straight to the required size when doubling would not be enough.

@@ -1148,11 +1148,18 @@ namespace Brivelin.CyCore.Collections
             }
             if (_data.IsUnique)
             {
-                // Each item is checked only against what is already stored, so duplicates
-                // inside the incoming range itself are not caught here.
+                // Each item is checked against what is already stored and against the items
+                // before it in the incoming range.
                 for (var i = 0; i < count; i++)
                 {
                     CheckUnique(items[i]);
+                    for (var j = 0; j < i; j++)
+                    {
+                        if (items[i] == null ? items[j] == null : items[i].Equals(items[j]))
+                        {
+                            throw new NotSupportedException(A.UA.L(41024));
+                        }
+                    }
                 }
             }
             // Grows once for the whole range rather than per element. EnsureCapacity either

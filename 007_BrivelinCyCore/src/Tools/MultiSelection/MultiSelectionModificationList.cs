@@ -591,11 +591,15 @@ namespace Brivelin.CyCore.Tools.MultiSelection
 			if (count == 0)
 			return;
 			
-			// Checks the first count items against current contents only; duplicates inside the
-			// source itself are not rejected.
+			// Checks the first count items against current contents and against each other.
 			if (_data.IsUnique)
 			for (int i = 0; i < count; ++i)
+			{
 			CheckNotContained(items[i]);
+			for (int j = 0; j < i; ++j)
+			if (items[i] == null ? items[j] == null : items[i].Equals(items[j]))
+			throw new System.NotSupportedException(A.UA.L(41024));
+			}
 			if (_data.Count + count > _data.Items.Length)
 			_data.EnsureCapacity(_data.Count + count);
 			

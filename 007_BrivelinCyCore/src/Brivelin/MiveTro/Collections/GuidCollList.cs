@@ -514,7 +514,14 @@ namespace Brivelin.CyCore.Collections
 		{
 			if (count == 0) return;
 			if (_data.IsUnique)
-				for (Int32 i = 0; i < count; ++i) EnsureUnique(items[i]);
+				for (Int32 i = 0; i < count; ++i)
+				{
+					EnsureUnique(items[i]);
+					for (Int32 j = 0; j < i; ++j)
+						if (items[i].Equals(items[j]))
+							throw new
+								NotSupportedException(A.UA.L(41024));
+				}
 			if (_data.Count + count > _data.Items.Length)
 				_data.Grow(_data.Count + count);
 			Array.Copy(items,

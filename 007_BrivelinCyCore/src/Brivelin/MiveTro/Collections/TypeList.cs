@@ -616,11 +616,16 @@ namespace Brivelin.CyCore.Collections
 			if(len == 0)
 				return;
 
-			// Each value is checked only against items already in the list, not against the other
-			// values being added, so duplicates within the same array are not caught.
+			// Each value is checked against items already in the list and against the values
+			// before it in the same array.
 			if(_data.IsUnique)
 				for(Int32 i = 0; i < len; ++i)
+				{
 					_CheckUniqe(array[i]);
+					for(Int32 j = 0; j < i; ++j)
+						if(array[i] == null ? array[j] == null : array[i].Equals(array[j]))
+							throw new NotSupportedException("item already exists");
+				}
 
 			// Growth to at least Count + len, or to double the capacity if that is larger.
 			if(_data.Count + len > _data.Items.Length)

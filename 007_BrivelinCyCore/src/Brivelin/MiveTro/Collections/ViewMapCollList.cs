@@ -405,12 +405,16 @@ namespace Brivelin.CyCore.Collections
 			if (M == 0)
 				return;
 
-			// Each incoming item is checked only against the items already in the list, not
-			// against the other incoming items, and the whole range is checked before anything is
+			// Each incoming item is checked against the items already in the list and against
+			// the incoming items before it, and the whole range is checked before anything is
 			// added.
 			if (_data.IsUnique)
-				for (int i = 0; i < M; i++)
+				for (int i = 0; i < M; i++) {
 					CheckUnique(L[i]);
+					for (int j = 0; j < i; j++)
+						if (L[i] == null ? L[j] == null : L[i].Equals(L[j]))
+							throw new NotSupportedException();
+				}
 
 			if (_data.Count + M > _data.Items.Length)
 				_data.IncDim(_data.Count + M);
