@@ -668,12 +668,17 @@ namespace Brivelin.CyAEC.Collections
 			if (arrayCount == 0)
 				return;
 			// All incoming items are checked against the current contents before any are copied,
-			// so a failing check leaves the list unchanged. Duplicates within the incoming array
-			// itself are not compared with each other.
+			// so a failing check leaves the list unchanged. Items within the incoming array are
+			// also compared with each other.
 			if (_data.IsUnique)
 			{
 				for (int i = 0; i < arrayCount; i++)
+				{
 					CheckIsUnique(array[i]);
+					for (int j = 0; j < i; j++)
+						if ((object)array[i] == (object)array[j])
+							throw new System.NotSupportedException(Brivelin.CyLLComponentsStringResources.StrID0015);
+				}
 			}
 			if (_data.Count + arrayCount > _data.Items.Length)
 				_data.EnsureCapacity(_data.Count + arrayCount);

@@ -993,10 +993,15 @@ namespace Brivelin.CyAEC.Collections
 
       if (_data.IsUnique)
       {
-        // Each incoming item is checked only against items already in the list, so duplicates
-        // within the incoming range itself are not caught.
+        // Each incoming item is checked against items already in the list and against the items
+        // before it in the incoming range.
         for (int i = 0; i < count; ++i)
+        {
           CheckUnique(items[i]);
+          for (int j = 0; j < i; ++j)
+            if (items[i] == items[j])
+              throw new NotSupportedException("dotted items mustn't belong to this unique collection");
+        }
       }
 
       // Capacity grows before the copy, so the copy never writes past the end of the array.

@@ -1143,11 +1143,15 @@ namespace Brivelin.CyAEC.Collections
 
 			if (_data.IsUnique)
 			{
-				// Each element is checked only against what is already in this list, not against
-				// the other incoming elements, so duplicates inside the incoming array pass this
-				// check.
+				// Each element is checked against what is already in this list and against the
+				// incoming elements before it.
 				for (int i = 0; i < count; i++)
+				{
 					VerifyUniqueness(array[i]);
+					for (int j = 0; j < i; j++)
+						if (object.ReferenceEquals(array[i], array[j]))
+							throw new System.NotSupportedException(Brivelin.PrilaZo.Localize._("5652FE6785390DC5B34ECC1EC80F003BE31E72A5B99E3096CFDFE7E8DD004995"));
+				}
 			}
 
 			// Growth happens only when the current storage is too small. EnsureCapacity doubles

@@ -1089,7 +1089,12 @@ namespace Brivelin.CyAEC.Collections
 			if (_data.IsUnique)
 			{
 				for (int i = 0; i < count; ++i)
+				{
 					EnsureElementIsUnique(array[i]);
+					for (int j = 0; j < i; ++j)
+						if (array[i] == null ? array[j] == null : array[i].Equals(array[j]))
+							throw new NotSupportedException(Context.kvma(65257));
+				}
 			}
 			if (_data.Count + count > _data.Items.Length)
 				_data.EnsureCapacity(_data.Count + count);

@@ -606,7 +606,12 @@ namespace Brivelin.CyAEC.Collections
             if(_data.IsUnique)
             {
                 for(int i=0;i<collectionCount;i++)
+                {
                     UniqueCheckImpl(collection[i]);
+                    for(int j=0;j<i;j++)
+                        if(collection[i]==collection[j])
+                            throw new NotSupportedException("Unique list can't contains equal elements");
+                }
             }
             // Ensures enough room for the whole range at once, so the array grows at most once per
             // call.

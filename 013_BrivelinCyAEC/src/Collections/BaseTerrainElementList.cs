@@ -507,6 +507,13 @@ namespace Brivelin.CyAEC.Collections
                 for (int i = 0; i < count; i++)
                 {
                     CheckUnique(source[i]);
+                    for (int j = 0; j < i; j++)
+                    {
+                        if (source[i] == source[j])
+                        {
+                            throw new NotSupportedException(Strings.Z26036);
+                        }
+                    }
                 }
             }
             if (_data.Count + count > _data.Items.Length)

@@ -418,6 +418,9 @@ namespace Brivelin.CyAEC.Collections {
 			if (_data.IsUnique) {
 				for (var i = 0; i < count; i++) {
 					SafelyCheckForInvariant(array[i]);
+					for (var j = 0; j < i; j++)
+						if (array[i] == array[j])
+							throw new NotSupportedException(A.PP.L(56381));
 				}
 			}
 			// Grows at most once for the whole range, not once per item.

@@ -250,7 +250,7 @@ public virtual void TrimToSize(){_data.SetCapacity(_data.Count);
 /// backing array, which is longer than its Count, be passed in directly.
 /// </summary>
 private void AddRange(BaseWall[] array,int count){if(count==0){return;//追加されていなくても問題なし
-}if(_data.IsUnique){for(int i=0;i<count;i++){CheckUnique(array[i]);
+}if(_data.IsUnique){for(int i=0;i<count;i++){CheckUnique(array[i]);for(int j=0;j<i;j++){if(array[i]==array[j]){throw new NotSupportedException(A.PP.L(56381));}}
 }}if(_data.Count+count>_data.Items.Length){_data.Reserve(_data.Count+count);
 }Array.Copy(array,0,_data.Items,_data.Count,count);
 _data.Count+=count;}

@@ -1085,6 +1085,11 @@ namespace Brivelin.CyAEC.Collections
 			if (_data.IsUnique) {
 				for (int i = 0; i < count; ++i) {
 					CheckNotContained(items[i]);
+					for (int j = 0; j < i; ++j) {
+						if (ReferenceEquals(items[i], items[j])) {
+							throw new System.NotSupportedException("BuildingList does not allow duplicate items");
+						}
+					}
 				}
 			}
 

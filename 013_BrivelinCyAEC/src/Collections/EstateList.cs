@@ -446,11 +446,13 @@ namespace Brivelin.CyAEC.Collections
 			if (N == 0)
 				return;
 			if (_data.IsUnique) {
-				// Checks only the first N slots of the source array. It checks against
-				// the current contents only, so duplicates inside the source array itself are not
-				// caught.
+				// Checks only the first N slots of the source array, each against the current
+				// contents and against the slots before it.
 				for (int i = 0; i < N; i++) {
 					EnsureUniqueness (array[i]);
+					for (int j = 0; j < i; j++)
+						if ((object)array[i] == array[j])
+							throw new NotSupportedException (Resources.OpNotAllowedWithUniqueKeys);
 				}
 			}
 			// The capacity grows once for the whole batch. EnsureCapacity at least doubles, so

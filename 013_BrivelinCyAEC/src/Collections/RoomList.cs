@@ -640,10 +640,13 @@ namespace Brivelin.CyAEC.Collections {
       //{{{ Helpers
       void InsertRange(BRoom[] array,int arrayCount) {
          if(arrayCount==0) return;
-         // Each room of the incoming array is checked against the current list only. Rooms that
-         // repeat inside the incoming array itself are not compared to each other here.
+         // Each room of the incoming array is checked against the current list and against the
+         // rooms before it in the incoming array.
          if(this._data.IsUnique)
-            for(int i=0;i<arrayCount;++i) RaiseDuplicateIfRoomExists(array[i]);
+            for(int i=0;i<arrayCount;++i) {
+               RaiseDuplicateIfRoomExists(array[i]);
+               for(int j=0;j<i;++j) if((object)array[i]==(object)array[j]) throw new System.NotSupportedException(A.PP.L(56381));
+            }
          // Capacity grows once for the whole batch instead of once per element.
          if(this._data.Count+arrayCount>this._data.Items.Length) this._data.EnsureCapacity(this._data.Count+arrayCount);
          // Elements are appended after Count, so "insert" here always means adding at the end.

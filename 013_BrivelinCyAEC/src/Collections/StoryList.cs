@@ -903,10 +903,17 @@ namespace Brivelin.CyAEC.Collections
 			{
 				// Only the first count elements of the passed array are checked. Checks
 				// run before any copy, so a duplicate throws with the list unchanged. Items in the
-				// incoming array are compared only against the list, not against each other.
+				// incoming array are compared against the list and against each other.
 				for (int i = 0; i < count; i++)
 				{
 					ValidateUnique(value[i]);
+					for (int j = 0; j < i; j++)
+					{
+						if (value[i] == value[j])
+						{
+							throw new NotSupportedException("The list is set to only contain unique values, and this item already exists in the list");
+						}
+					}
 				}
 			}
 

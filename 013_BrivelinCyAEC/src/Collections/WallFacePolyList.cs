@@ -218,8 +218,12 @@ namespace Brivelin.CyAEC.Collections {
 			if (count == 0)
 				return;
 			if (_data.IsUnique)
-				for (int i = 0; i < count; ++i)
+				for (int i = 0; i < count; ++i) {
 					Debug_VerifyUnique(array[i]);
+					for (int j = 0; j < i; ++j)
+						if (array[i] == null ? array[j] == null : array[i].Equals(array[j]))
+							throw new NotSupportedException("this list does not allow duplicates");
+				}
 			// Grows only when needed, so appending within the spare capacity never reallocates.
 			if (_data.Count + count > _data.Items.Length)
 				_data.EnsureCapacity(_data.Count + count);

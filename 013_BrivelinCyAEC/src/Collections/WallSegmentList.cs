@@ -434,10 +434,15 @@ namespace Brivelin.CyAEC.Collections
 
       if (_data.IsUnique == true)
       {
-        // Each incoming item is checked only against items already stored, not against the others
-        // in the same batch, so a batch can still add duplicates of itself.
+        // Each incoming item is checked against items already stored and against the others
+        // before it in the same batch.
         for (var i = 0; i < n; ++i)
+        {
           Check(array[i]);
+          for (var j = 0; j < i; ++j)
+            if (array[i] == array[j])
+              throw new NotSupportedException(KEYWORD_STRING.CANNOT_ADD_DUPLICATE_ELEMENT_IN_UNIQUE_COLLECTION);
+        }
       }
 
       // Grows once to fit the whole batch instead of once per item.

@@ -1104,7 +1104,12 @@ namespace Brivelin.CyAEC.Collections
 				return; // collection is empty
 			if (_data.IsUnique)
                 for (int i = 0; i < count; i++)
+				{
 					Check(items[i]);
+					for (int j = 0; j < i; j++)
+						if (ReferenceEquals(items[i], items[j]))
+							throw new NotSupportedException("DuplicateValueException");
+				}
             // The list grows at most once for the whole range.
             if (_data.Count + count > _data.Items.Length)
                 _data.EnsureCapacity(_data.Count + count);

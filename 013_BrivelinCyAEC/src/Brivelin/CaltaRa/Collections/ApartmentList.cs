@@ -773,11 +773,16 @@ namespace Brivelin.CyAEC.Collections {
 			if (count == 0) {
 				return;
 			}
-			// Items are checked only against what is already in the list, before any of them are
-			// copied. A rejected range therefore adds nothing.
+			// Items are checked against what is already in the list and against each other, before
+			// any of them are copied. A rejected range therefore adds nothing.
 			if (_data.IsUnique) { // checking if add
 				for (int i = 0; i < count; ++i) {
 					CheckUnique(array[i]);
+					for (int j = 0; j < i; ++j) {
+						if (array[i] == array[j]) {
+							throw new System.NotSupportedException("Can only add unique items to this collection");
+						}
+					}
 				}
 			}
 			// Capacity is ensured once for the whole range rather than once per item.

@@ -609,8 +609,12 @@ namespace Brivelin.CyAEC.Collections
         return;
       
       if (_data.IsUnique) {
-        for (int index=0 ; index < count ; index++)
+        for (int index=0 ; index < count ; index++) {
           Check(items[index]);
+          for (int j=0 ; j < index ; j++)
+            if (items[index] == items[j])
+              throw new NotSupportedException(A.PP.L(56381));
+        }
       }
       
       // Grows the array once for the whole batch rather than once per item.
