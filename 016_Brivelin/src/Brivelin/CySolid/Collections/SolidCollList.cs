@@ -370,6 +370,13 @@ namespace Brivelin.CySolid.Collections
 				for (int i = 0; i < count; ++i)
 				{
 					CheckUnique(array[i]);
+					for (int j = 0; j < i; ++j)
+					{
+						if (array[i] == null ? array[j] == null : array[i].Equals(array[j]))
+						{
+							throw new NotSupportedException("Duplicate item not allowed in this collection");
+						}
+					}
 				}
 			}
 			// Grows once for the whole batch instead of once per item.
