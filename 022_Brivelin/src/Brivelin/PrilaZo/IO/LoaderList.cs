@@ -924,7 +924,12 @@ namespace Brivelin.PrilaZo.IO
             // validate all items first
             if (_data.IsUnique)
                 for (Int32 index = 0; index < arrayCount; index++)
+                {
                     EnsureUnique(array[index]);
+                    for (Int32 j = 0; j < index; j++)
+                        if (array[index] == array[j])
+                            throw new NotSupportedException(A.PC.L(17423));
+                }
             // Growth happens at most once, to at least Count + arrayCount slots.
             if ((_data.Count + arrayCount) > _data.Items.Length)
                 _data.ValidateCapacity(_data.Count + arrayCount);

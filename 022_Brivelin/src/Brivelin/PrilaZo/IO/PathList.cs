@@ -761,9 +761,12 @@ namespace Brivelin.PrilaZo.IO
 			{
 				for(int i = 0; i < count; i++)
 				{
-					// This only checks against items already in the list, not for duplicates
-					// within range itself.
+					// This checks against items already in the list and against the items before
+					// it in range.
 					IsValueUnique(range[i]);
+					for(int j = 0; j < i; j++)
+						if(object.ReferenceEquals(range[i], range[j]))
+							throw new System.NotSupportedException("PathList is unique but contains duplicate items.");
 				}
 			}
 			// Grows once to hold the whole range instead of once per item.

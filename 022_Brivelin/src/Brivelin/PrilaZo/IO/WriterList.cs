@@ -1114,6 +1114,13 @@ namespace Brivelin.PrilaZo.IO
                 for(int i = 0; i < count; i++)
                 {
                     CheckUnique(array[i]);
+                    for(int j = 0; j < i; j++)
+                    {
+                        if(array[i] == array[j])
+                        {
+                            throw new NotSupportedException(Res.Get(Strings.BothUniqueCheck));
+                        }
+                    }
                 }
             }
             var size = _data.Count;
