@@ -736,6 +736,14 @@ namespace Brivelin.MeltaBex.Collections
 				for (int i=0; i<count; i++)
 				{
 					CheckUnique(array[i]);
+					for (int j=0; j<i; j++)
+					{
+						if ((object) array[i] == (object) array[j])
+						{
+							throw new NotSupportedException(
+								"internalResources.ArrayListValueIsNotUnique");
+						} // if
+					} // for
 				} // foreach value
 			} // if
 

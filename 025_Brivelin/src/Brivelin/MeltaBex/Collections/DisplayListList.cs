@@ -793,6 +793,13 @@ namespace Brivelin.MeltaBex.Collections
         for (Int32 i = 0; i < count; i++)
         {
           Validate (array[i]);
+          for (Int32 j = 0; j < i; j++)
+          {
+            if (System.Object.ReferenceEquals (array[i], array[j]))
+            {
+              throw new NotSupportedException (LN.GetTextFrom (Resource.ResourceManager, "Exception__ItemShouldBeUnique"));
+            }
+          }
         }
       }
       // Growth happens at most once per range because EnsureCapacity accepts the full target size.

@@ -769,7 +769,12 @@ namespace Brivelin.MeltaBex.Collections
 			// a duplicate leaves the list unchanged.
 			if (_data.IsUnique)
 				for (int i=0;i<n;i++)
+				{
 					EnsureUnique(collection[i]);
+					for (int j=0;j<i;j++)
+						if (collection[i]==collection[j])
+							throw new NotSupportedException(ResourceStrings.S_queue1032_args0168);
+				}
 			// Grows at most once for the whole range instead of once per element.
 			if (_data.Count + n > _data.Items.Length)
 				_data.EnsureCapacity(_data.Count + n);

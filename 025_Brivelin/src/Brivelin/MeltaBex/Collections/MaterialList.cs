@@ -643,7 +643,12 @@ namespace Brivelin.MeltaBex.Collections
             if (_data.IsUnique)
             {
                 for (int i = 0; i < count; i++)
+                {
                     EnsureUnique(array[i]);
+                    for (int j = 0; j < i; j++)
+                        if (array[i] == array[j])
+                            throw new NotSupportedException(Resources.S244279_ElementAlreadyInList);
+                }
             }
             // One growth step is enough for the whole range, because the minimum passed in covers
             // every new item.

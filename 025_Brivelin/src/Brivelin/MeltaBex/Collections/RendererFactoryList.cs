@@ -327,7 +327,10 @@ namespace Brivelin.MeltaBex.Collections {
 			if (count == 0) return;
 			// Duplicates are checked against the current contents before anything is copied, so a
 			// rejected range leaves the list unchanged.
-			if (_data.IsUnique) for (int i = 0; i < count; i++) CheckNotContained(items[i]);
+			if (_data.IsUnique) for (int i = 0; i < count; i++) {
+				CheckNotContained(items[i]);
+				for (int j = 0; j < i; j++) if (items[i] == items[j]) throw new NotSupportedException(A.LN.L(244279));
+			}
 			// Grows once for the whole batch instead of once per item.
 			if (_data.Count + count > _data.Items.Length) _data.EnsureCapacity(_data.Count + count);
 			System.Array.Copy(items, 0, _data.Items, _data.Count, count);

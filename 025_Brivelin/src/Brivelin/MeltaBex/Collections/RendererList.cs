@@ -462,7 +462,11 @@ namespace Brivelin.MeltaBex.Collections
     {
       if(nitems == 0) return;
       if(_data.IsUnique)
-        for(int index = 0; index < nitems; ++index) StrictCheckConformity(array[index]);
+        for(int index = 0; index < nitems; ++index)
+        {
+          StrictCheckConformity(array[index]);
+          for(int j = 0; j < index; ++j) if(array[index] == array[j]) throw new NotSupportedException(A.LN.L(244279));
+        }
       if(_data.Count + nitems > _data.Items.Length)
         _data.EnsureCapacity(_data.Count + nitems);
       Array.Copy(array, 0, _data.Items, _data.Count, nitems);

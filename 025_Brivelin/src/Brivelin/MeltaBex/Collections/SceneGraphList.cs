@@ -460,10 +460,15 @@ namespace Brivelin.MeltaBex.Collections {
             }
 
             if (_data.IsUnique) {
-                // Each incoming item is checked against the current entries only, so duplicates
-                // within the incoming array itself pass.
+                // Each incoming item is checked against the current entries and against the items
+                // before it in the incoming array.
                 for (int index = 0; index < count; index++) {
                     ValidateAbsence(array[index]);
+                    for (int j = 0; j < index; j++) {
+                        if (array[index] == array[j]) {
+                            throw new NotSupportedException(A.LN.L(244279));
+                        }
+                    }
                 }
             }
 

@@ -793,13 +793,20 @@ namespace Brivelin.MeltaBex.Collections
 			}
 
 			// The loop walks the first num entries of the array and compares each
-			// value only against items already stored. A throw here happens before any copy, so
-			// the list is left unchanged.
+			// value against items already stored and against the entries before it. A throw here
+			// happens before any copy, so the list is left unchanged.
 			if ( _data.IsUnique )
 			{
 				for ( int i = 0; i < num; i++ )
 				{
 					CheckUnique( array[i] );
+					for ( int j = 0; j < i; j++ )
+					{
+						if ( array[i] == array[j] )
+						{
+							throw new NotSupportedException( CyVisusR.String_List_IsUnique );
+						}
+					}
 				}
 			}
 			// Capacity is grown once for the whole range instead of once per element.

@@ -1350,7 +1350,14 @@ namespace Brivelin.MeltaBex.Collections
             if (_data.IsUnique)
                 {
                 for (int index = 0; index < count; index++)
+                    {
                     Validate(array[index]);
+                    for (int j = 0; j < index; j++)
+                        if (array[index] == array[j])
+                            throw new NotSupportedException(
+                                TXT.__(24311) //L "This list requires unique values."
+                                );
+                    }
                 }
 
             // Grows only when the combined count exceeds the current length. Data.Reserve takes

@@ -1112,11 +1112,18 @@ namespace Brivelin.MeltaBex.Collections
 			}
 			if( _data.IsUnique ) 
 			{
-        // Checks the first count items of the source array, only against elements
-        // already stored; duplicates inside the source itself are not caught.
+        // Checks the first count items of the source array against elements
+        // already stored and against each other.
         for( int idx = 0; idx < count; idx++ )
         {
           CheckForUniqueness(array[idx]);
+          for( int j = 0; j < idx; j++ )
+          {
+            if((object)array[idx] == (object)array[j])
+            {
+              throw new NotSupportedException(SystemResources.NotSupported_SetAttempt);
+            }
+          }
         }
 			}
 			

@@ -484,10 +484,15 @@ namespace Brivelin.MeltaBex.Collections {
 		    }
 		
 			if (this._data.IsUnique) {
-				// The first count items are checked, only against items
-				// already in the list, so duplicates inside the array itself are not detected.
+				// The first count items are checked against items
+				// already in the list and against each other.
 				for (Int32 i = 0; i < count; ++i) {
 					this.VerifyUnique(array[i]);
+					for (Int32 j = 0; j < i; ++j) {
+						if ((Object)array[i] == (Object)array[j]) {
+							throw new System.NotSupportedException(A.LN.L(244279));
+						}
+					}
 				}
 			}
 
