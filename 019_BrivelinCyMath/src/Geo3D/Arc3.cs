@@ -86,7 +86,7 @@ namespace Brivelin.CyMath.Geo3D
 			this.radiusX = 1;
 			this.radiusY = 1;
 			this.angle = 0;
-			this.normal = Vector3.unitZ;
+			this.normal = (Vector3)Vector3.unitZ.Clone();
 
 			this.startPoint = new Vector3(1, 0, 0);
 			this.endPoint = new Vector3(1, 0, 0);
