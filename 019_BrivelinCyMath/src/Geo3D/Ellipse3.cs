@@ -269,17 +269,18 @@ namespace Brivelin.CyMath.Geo3D
 		public Poly3 Discretize(int numberOfSegments)
 		{
 			Plane plane = new Plane(this.normal, 0.0);
-			// The plane through the origin keeps the center offset in 2D; the inverse matrix maps
-			// the points back.
+			// The ellipse is built around the origin in the plane through the origin; the inverse
+			// matrix maps the points back and they are then moved to the center.
 			Matrix4 p2d = plane.CreateInverseMatrix();
 
 			Geo2D.Ellipse2 e2 = new Geo2D.Ellipse2(
-				new Vector2(this.center.Transformed(p2d)),
+				new Vector2(0, 0),
 				this.radiusX,
 				this.radiusY,
 				this.angle);
 			Poly3 d = new Poly3(e2.Discretize(numberOfSegments));
 			d.Transform(p2d.Inverse());
+			d.Translate(this.center);
 			return d;
 		} // Discretize(numberOfSegments)
 
