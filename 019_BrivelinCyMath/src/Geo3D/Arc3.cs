@@ -360,6 +360,8 @@ namespace Brivelin.CyMath.Geo3D
 
 			Geo2D.Arc2 geo2d = this.CalculateGeo2D(m);
 			Poly3 res = new Poly3(geo2d.Discretize(closePolygon, numberOfSegments));
+			// The 2D arc drops the center's offset along the normal, so it is added back first.
+			res.Translate(new Vector3(0, 0, this.center.Transformed(m).z));
 
 			res.Transform(m.Inverse());
 			return res;
