@@ -355,10 +355,9 @@ namespace Brivelin.CyMath.Geo2D
 		/// </summary>
 		public override int GetHashCode()
 		{
-			// The hash is built from the lists' own hash codes rather than from what Equals
-			// compares, so two results that are equal by area can have different hashes.
-			return this.triangles.GetHashCode() ^ this.rectangles.GetHashCode()
-				^ this.trapezoids.GetHashCode();
+			// The hash uses only the list counts, since areas are compared with a tolerance.
+			return this.triangles.Count ^ (this.rectangles.Count << 10)
+				^ (this.trapezoids.Count << 20);
 		}
 
 		///	<summary>
