@@ -902,18 +902,18 @@ namespace Brivelin.CyMath {
 			double lunarDeclination = DegreesPerRadian * Math.Atan(y1 / z1);
 			// Hours, moved into [0, 24) below. The sidereal-time and horizon steps that follow
 			// match GetSunDirection.
-			double lunarRightAscension = DegreesPerRadian * 24 * Math.Atan(x1 / (u + z1)) / 360;
+			double lunarRightAscension = DegreesPerRadian * 48 * Math.Atan(x1 / (u + z1)) / 360;
 			if( lunarRightAscension < 0 ) {
 				lunarRightAscension += 24;
 			}
 
 			//Local siderial time
 			double long2 = -longitude * 360 / (2 * Math.PI);
-			double djd = (int)t;
-			if( djd > t ) {
+			double djd = (int)dDouble;
+			if( djd > dDouble ) {
 				djd--;
 			}
-			dfrac = (t - djd) * 24;
+			dfrac = (dDouble - djd) * 24;
 			double t2 = (djd - 51544.5) / 36525;
 			double tsid = 6.697374558 + 1.0027379093 * dfrac + (8640184.812866 + (0.093104 - 0.0000062 * t2) * t2) * t2 / 3600;
 
