@@ -1115,7 +1115,7 @@ namespace Brivelin.CyAEC.Elements.Roof
             else
             {
                 if (n.z < -0.00000001)
-                    m *= Matrix34.RotationX(1, 0);
+                    m *= Matrix34.RotationX(-1, 0);
             }
             if (n.y < -0.00000001)
                 m *= Matrix34.RotationZ(-1, 0);
