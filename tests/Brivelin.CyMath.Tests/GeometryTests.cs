@@ -144,6 +144,19 @@ namespace Brivelin.CyMath.Tests
             Assert.True(ellipse.Center.NearEqual(new Vector2(1, 2)), ellipse.Center.ToString());
         }
 
+        [Fact]
+        public void TriangleWindingFollowsThePointOrder()
+        {
+            Triangle2 ccw = new Triangle2(new Vector2(0, 0), new Vector2(2, 0), new Vector2(0, 2));
+            Assert.Equal(2.0, ccw.SignedArea, 12);
+            Assert.Equal(Util.WindingRule.CounterClockwise, ccw.Winding);
+            // The same points with the second and third swapped run clockwise.
+            Triangle2 cw = new Triangle2(new Vector2(0, 0), new Vector2(0, 2), new Vector2(2, 0));
+            Assert.Equal(-2.0, cw.SignedArea, 12);
+            Assert.Equal(Util.WindingRule.Clockwise, cw.Winding);
+            Assert.Equal(2.0, cw.Area, 12);
+        }
+
         static void AddSquare(HiddenLine.HiddenLine hl, double x, double y, double z, string tag)
         {
             Vector3 a = new Vector3(x, y, z), b = new Vector3(x + 2, y, z), c = new Vector3(x + 2, y + 2, z), d = new Vector3(x, y + 2, z);
