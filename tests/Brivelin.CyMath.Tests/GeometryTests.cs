@@ -157,6 +157,19 @@ namespace Brivelin.CyMath.Tests
             Assert.Equal(2.0, cw.Area, 12);
         }
 
+        [Fact]
+        public void CirclesEllipsesAndArcsAreDiscretizedAtTheirCentresHeight()
+        {
+            // All three lie in the horizontal plane through (1, 2, 5).
+            Vector3 c = new Vector3(1, 2, 5), n = new Vector3(0, 0, 1);
+            Geo3D.Poly3[] polys = { new Geo3D.Circle3(c, 1, n).Discretize(8), new Geo3D.Ellipse3(c, 2, 1, n, 0).Discretize(8),
+                new Geo3D.Arc3(c, 1, 1, new Vector3(2, 2, 5), new Vector3(1, 3, 5), n).Discretize(false, 8) };
+            foreach (Geo3D.Poly3 poly in polys)
+                foreach (Vector3 q in poly.Points)
+                    Assert.Equal(5.0, q.z, 9);
+            Assert.True(polys[0].GetBBox().max.NearEqual(new Vector3(2, 3, 5)), polys[0].GetBBox().max.ToString());
+        }
+
         static void AddSquare(HiddenLine.HiddenLine hl, double x, double y, double z, string tag)
         {
             Vector3 a = new Vector3(x, y, z), b = new Vector3(x + 2, y, z), c = new Vector3(x + 2, y + 2, z), d = new Vector3(x, y + 2, z);
