@@ -170,6 +170,19 @@ namespace Brivelin.CyMath.Tests
             Assert.True(polys[0].GetBBox().max.NearEqual(new Vector3(2, 3, 5)), polys[0].GetBBox().max.ToString());
         }
 
+        [Fact]
+        public void ResetScaleKeepsThePosition()
+        {
+            // Scaled by 2, then moved to (10, 0, 0): without the scale the origin still lands at
+            // (10, 0, 0) and (1, 0, 0) one unit further.
+            Transform3D t = new Transform3D();
+            t.Scale(2, 2, 2);
+            t.Move(10, 0, 0);
+            t.ResetScale();
+            Assert.True(new Vector3(0, 0, 0).Transformed(t.Matrix).NearEqual(new Vector3(10, 0, 0)));
+            Assert.True(new Vector3(1, 0, 0).Transformed(t.Matrix).NearEqual(new Vector3(11, 0, 0)));
+        }
+
         static void AddSquare(HiddenLine.HiddenLine hl, double x, double y, double z, string tag)
         {
             Vector3 a = new Vector3(x, y, z), b = new Vector3(x + 2, y, z), c = new Vector3(x + 2, y + 2, z), d = new Vector3(x, y + 2, z);
