@@ -151,7 +151,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
       {
         // Once the list holds SelectionCount planes, a multi-select pick replaces the last entry,
         // so the count never grows past that limit through this path.
-        if ((selectedPln.Count >= SelectionCount) && multiSelect)
+        if ((SelectionCount != 0) && (selectedPln.Count >= SelectionCount) && multiSelect)
         {
           selectedPln.RemoveAt(selectedPln.Count - 1);
           selectedPln.Add(pln);
