@@ -157,7 +157,7 @@ namespace Brivelin.AECPlus.Elements.BeamTools
                             }
                             else
                             {
-                                P3 = new Vector3(refEdge.p1);
+                                P1 = new Vector3(refEdge.p1);
                             }
                             break;
                         default:
