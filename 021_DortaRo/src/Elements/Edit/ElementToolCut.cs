@@ -161,11 +161,13 @@ namespace DortaRo.Elements.Edit
 					}
 				}
 			}
-			catch
+			catch (System.Exception ex)
 			{
-				// Any failure in a step ends with the selection cleared; the exception itself is
-				// dropped.
+				// Any failure in a step ends with the selection cleared, the error shown and the
+				// tool ended.
 				CadTool3dUniversal.DeSelectObjects(true,document,selectedBars);
+				System.Windows.Forms.MessageBox.Show(ex.Message, this.undoText, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
+				this.Document.ToolStack.AbortAllTools();
 			}
 		}
 
