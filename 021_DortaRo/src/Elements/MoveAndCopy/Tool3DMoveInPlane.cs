@@ -284,11 +284,13 @@ namespace DortaRo.Elements.MoveAndCopy
         /// </summary>
         protected virtual void DoStep5()
         {
-            DlgTranslations dlg = new DlgTranslations(this);
-            if (System.Windows.Forms.DialogResult.OK == dlg.ShowDialog())
+            using (DlgTranslations dlg = new DlgTranslations(this))
             {
-                relMovements = dlg.RelMovements;
-                TransformObjects();
+                if (System.Windows.Forms.DialogResult.OK == dlg.ShowDialog())
+                {
+                    relMovements = dlg.RelMovements;
+                    TransformObjects();
+                }
             }
         }
     }
