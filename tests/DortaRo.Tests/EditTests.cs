@@ -94,5 +94,21 @@ namespace DortaRo.Tests
             Assert.Equal(min, Min(cut), 6);
             Assert.Equal(max, Max(cut), 6);
         }
+
+        // The cut's properties cloned (as for undo or copy) keep the cut copies and the cut side.
+        [Fact]
+        public void CutPropertiesClonedKeepTheCutCopiesAndSide()
+        {
+            BarBaseElement bar = Bar(new Vector3(0, 0, 0), new Vector3(2, 0, 0));
+            TrimCutProperties props = new TrimCutProperties(new BaseObjectCollList { bar }, new Vector3List { new Vector3(0.2, 0, 0) },
+                new List<PlanePN> { new PlanePN(new Vector3(0.5, 0, 0), new Vector3(1, 0, 0)) }, true, true);
+            props.ChangeCutingSide = true;
+            props.CutElements(0.0);
+
+            TrimCutProperties clone = (TrimCutProperties)props.Clone();
+
+            Assert.Equal(1, clone.ObjectsBuffer.Count);
+            Assert.True(clone.ChangeCutingSide);
+        }
     }
 }
