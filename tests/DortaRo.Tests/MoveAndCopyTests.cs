@@ -94,5 +94,20 @@ namespace DortaRo.Tests
             Assert.Equal(new[] { 3.0, 6.0 }, ys.Select(y => Math.Round(y, 6)).ToArray());
             Assert.Equal(0.0, bar.Bough.ComputeGlobalMatrix().Origin.y, 6);
         }
+
+        // Offsets typed into the move dialog stay through a later layout pass (as on a resize).
+        [Fact]
+        public void MoveDialogKeepsTypedOffsetsOnLayout()
+        {
+            using (DlgTranslations dlg = new DlgTranslations())
+            {
+                foreach (Brivelin.AECPlus.Tools.BatiNumericBox box in dlg.Controls.OfType<Brivelin.AECPlus.Tools.BatiNumericBox>())
+                    box.Value = 2.0;
+
+                dlg.PerformLayout();
+
+                Assert.Equal(new[] { 2.0, 2.0, 2.0 }, new[] { dlg.RelMovements.x, dlg.RelMovements.y, dlg.RelMovements.z });
+            }
+        }
     }
 }
