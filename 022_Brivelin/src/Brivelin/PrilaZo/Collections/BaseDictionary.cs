@@ -36,8 +36,8 @@ namespace Brivelin.PrilaZo.Collections {
         }
         
         /// <summary>
-        /// A failure is logged and leaves a partly filled dictionary; duplicate keys in the data
-        /// throw and stop loading there.
+        /// A failure, such as a duplicate key in the data, is logged and the exception is rethrown
+        /// to the caller.
         /// </summary>
         protected BaseDictionary(SerializationInfo info, StreamingContext context) {
             try {
@@ -52,6 +52,7 @@ namespace Brivelin.PrilaZo.Collections {
             catch (Exception ex) {
                 Logging.Log(this, Resource.ColLib_logSerializationCtor, ex, LoggingType.ExceptionCaught);
                 Logging.LogSerilizationData(this, info, context);
+                throw;
             }
         }
         
