@@ -1,4 +1,5 @@
 using System;
+using System.Drawing;
 using System.IO;
 using Brivelin.PrilaZo;
 using Brivelin.PrilaZo.Configuration;
@@ -45,5 +46,28 @@ public class CyConfigTests
         Assert.Empty(empty.Categories);
         Assert.True(empty.HasUnpersistedChanges);
         Assert.Null(empty.FindCategory("Display"));
+    }
+
+    [Fact]
+    public void RectangleFAndEmptyArrayOptionsAreReadBack()
+    {
+        string name = "PrilaZoConfig" + Guid.NewGuid().ToString("N");
+        CyConfig config = new CyConfig(name, false, CyConfigStorageType.TempPath);
+        try
+        {
+            config["Shapes", "Frame"] = new RectangleF(1.5f, 20, 300, 40.25f);
+            config["Shapes", "Marks"] = new int[0];
+            config["Shapes", "Widths"] = new double[0];
+            Assert.True(config.PersistChanges());
+
+            CyConfig read = new CyConfig(config.Path);
+            Assert.Equal(new RectangleF(1.5f, 20, 300, 40.25f), read["Shapes", "Frame", RectangleF.Empty]);
+            Assert.Equal(new int[0], read["Shapes", "Marks", null]);
+            Assert.Equal(new double[0], read["Shapes", "Widths", null]);
+        }
+        finally
+        {
+            File.Delete(config.Path);
+        }
     }
 }
