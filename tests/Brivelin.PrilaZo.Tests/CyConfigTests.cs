@@ -70,4 +70,14 @@ public class CyConfigTests
             File.Delete(config.Path);
         }
     }
+
+    [Fact]
+    public void ToXmlKeepsNonAsciiText()
+    {
+        CyConfig config = new CyConfig("PrilaZoNoSuchConfig", false, CyConfigStorageType.TempPath);
+        config["Display", "Name"] = "Grün";
+        string xml = config.ToXml();
+        Assert.StartsWith("<?xml", xml);
+        Assert.Contains(">Grün<", xml);
+    }
 }
