@@ -212,7 +212,7 @@ namespace Brivelin.MeltaBex.Files
       public string ToolTipText { get { return L(toolTipTextDict); } set { L(toolTipTextDict, value); } }
 
       /// <summary>ToolTip image for the CyFace control, used to offer .cyg files</summary>
-      public Image ToolTipImage { get { return toolTipImage; } set { if (toolTipImage != null) toolTipImage.Dispose(); toolTipImage = value; } }
+      public Image ToolTipImage { get { return toolTipImage; } set { if (toolTipImage != null && toolTipImage != value) toolTipImage.Dispose(); toolTipImage = value; } }
 
       /// <summary>Culture Locale ID (LCID), which specifies the language of ToolTipTitle and ToolTipText</summary>
       public int CultureLCID { get { return cultureLCID; } set { cultureLCID = value; } }
