@@ -41,7 +41,7 @@ namespace Brivelin.PrilaZo.Update
 				Components.Add(comp.Clone() as VersionComponent);
 			this.parent = source.parent;
 			this.identifier = source.identifier;
-			this.version = new VersionInfo(source.version);
+			this.version = (source.version == null) ? null : new VersionInfo(source.version);
 			this.date = source.date;			
 		}
 
