@@ -102,7 +102,8 @@ namespace Brivelin.PrilaZo.Update {
 		public void WriteToXml(XmlDocument doc, XmlElement parentElement) {
 			try {
 				XmlElement elem = doc.CreateElement("Component");
-				elem.SetAttribute("Version", m_version.ToString());
+				if (m_version != null)
+					elem.SetAttribute("Version", m_version.ToString());
 				elem.SetAttribute("Date", XmlConvert.ToString(m_dtDate, XmlDateTimeSerializationMode.Utc));
 				XmlText elemText = doc.CreateTextNode("Data");
 				elemText.Value = m_fileName;
