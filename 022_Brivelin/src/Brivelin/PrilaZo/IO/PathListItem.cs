@@ -175,11 +175,14 @@ namespace Brivelin.PrilaZo.IO
 		{
 			if(_path == null || basePath == null) return null;
 			if(_path.Length < basePath.Length) return null;
-			// Case-insensitive prefix match like GetRelativePath; the leading separator of the
-			// rest is removed.
+			// Case-insensitive prefix match at a separator boundary like GetRelativePath; the
+			// leading separator of the rest is removed.
 			if(String.Compare(_path.Substring(0, basePath.Length), basePath, true) == 0)
 			{
-				return RemoveLeadingSeperatorChar(_path.Substring(basePath.Length, _path.Length - basePath.Length));
+				String subPath = _path.Substring(basePath.Length, _path.Length - basePath.Length);
+				if(subPath.Length > 0 && basePath.Length > 0 && RemoveLeadingSeperatorChar(subPath) == subPath &&
+					RemoveLeadingSeperatorChar(basePath.Substring(basePath.Length - 1)).Length > 0) return null;
+				return RemoveLeadingSeperatorChar(subPath);
 			}
 			return null;			
 		}
