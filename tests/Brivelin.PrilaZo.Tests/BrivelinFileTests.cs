@@ -85,4 +85,29 @@ public class BrivelinFileTests
             Assert.Equal(BrivelinChunkIDs.CYG_CHUNK_ID_FILETAIL, file.Chunks[3].ChunkID);
         }
     }
+
+    [Fact]
+    public void AnImageDatabaseThatCannotBeDecodedFailsTheReadAndStaysEmpty()
+    {
+        string path = Path.Combine(Path.GetTempPath(), "PrilaZo" + Guid.NewGuid().ToString("N") + ".dat");
+        using (BrivelinFile file = new BrivelinFile())
+        {
+            file.Header.Signature = BrivelinChunkIDs.CYG_CHUNK_ID_IMDB_FILEHEAD;
+            file.Chunks.Add(new FileChunk(BrivelinChunkIDs.CYG_CHUNK_ID_IMAGEDB, new byte[] { 4, 0, 0, 0, 1, 2, 3, 4 }));
+            Assert.True(file.Write(path));
+        }
+        try
+        {
+            using (ImageDatabaseFile file = new ImageDatabaseFile())
+            {
+                Assert.False(file.Read(path));
+                Assert.NotNull(file.ImageDatabase);
+                Assert.Empty(file.ImageDatabase);
+            }
+        }
+        finally
+        {
+            File.Delete(path);
+        }
+    }
 }
