@@ -182,7 +182,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
                 boundaryLegend2.Transformation.Matrix.InitTranslated(newPoint.x, newPoint.y, newPoint.z);
                 boundaryLegend2.ParentObj = psiDet;
                 boundaryLegend2.ParentObj.AddReferenceToSuperelement(boundaryLegend2);
-                vm2D.ViewVisibilities.SetBaseObjectTypeVisible(typeof(BoundaryLegendElement));
+                if (vm2D != null)
+                {
+                    vm2D.ViewVisibilities.SetBaseObjectTypeVisible(typeof(BoundaryLegendElement));
+                }
 
                 if (createNewView)
                 {
@@ -198,6 +201,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
             catch (System.Exception ex)
             {
                 Logging.Log(this, ex.StackTrace, LoggingType.Error);
+                MessageBox.Show(ex.Message);
             }
         }
         protected override Tool.Result TransferPoint(Vector3 point)
