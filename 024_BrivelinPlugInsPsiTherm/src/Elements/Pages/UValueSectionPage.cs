@@ -213,7 +213,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
           // The entry with the stored index is looked up first. Id -1 marks a type that may not be
           // edited, so the selection is put back to it and a message is shown.
           BoundaryFxEntry entro = PsiTherm.Boundary4108Table.Fxlist.Find( delegate( BoundaryFxEntry entry ) { return entry.ComboIndex == p.FxTypeIndex; } );
-          if ( entro.Id == -1 )
+          if ( null != entro && entro.Id == -1 )
           {
             String s1 = ResourceHelper.GetString( "strUValueModulNoEditAllowed" );
             String caption = this.Text;
@@ -429,6 +429,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
       el.Calc( p );
 
       UpdateDialogData( false );
+      InitGlaserCtrl();
       UpdateGlaserCtrl();
     }
 
@@ -538,6 +539,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
         p.W2 = dlg.W2;
         p.Offs = dlg.Offs;
       }
+
+      dlg.Dispose();
     }
 
     private void lengthIncludedButton_Click( Object sender, EventArgs e )
@@ -779,6 +782,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
       // 
       resources.ApplyResources( this.lengthIncludedButton, "lengthIncludedButton" );
       this.lengthIncludedButton.Name = "lengthIncludedButton";
+      this.lengthIncludedButton.Click += new System.EventHandler( lengthIncludedButton_Click );
       // 
       // checkEditFxU
       // 
