@@ -51,13 +51,12 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
 
 		private static Vector2 wcPoint = new Vector2();
 		/// <summary>
-		/// The box comes from the plot extents, not from propsRef.pos and size, where Draw actually
-		/// paints.
+		/// The box comes from propsRef.pos and size, where Draw actually paints.
 		/// </summary>
 		public override V2DBoundingBox GetBoundingBox(ViewMan2D viewMan, ViewMap2D viewMap)
 		{
-			BBox2 bBox = new BBox2(plotDataRef.minX, plotDataRef.minY,
-				plotDataRef.minX + plotDataRef.sizeX, plotDataRef.minY + plotDataRef.sizeY);
+			BBox2 bBox = new BBox2(propsRef.pos.x, propsRef.pos.y - propsRef.size.y,
+				propsRef.pos.x + propsRef.size.x, propsRef.pos.y);
 			return (new V2DBoundingBox(bBox));
 		}
 
