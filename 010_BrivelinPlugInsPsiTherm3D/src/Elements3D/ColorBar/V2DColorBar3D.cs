@@ -64,12 +64,11 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
 		/// <returns>The objects bounding box.</returns>
 		public override V2DBoundingBox GetBoundingBox(ViewMan2D viewMan, ViewMap2D viewMap)
 		{
-			// The bounds come from the plot data extents, not from the legend position and size in
-			// propsRef.
-			double minX = plotDataRef.minX;
-			double minY = plotDataRef.minY;
-			double maxX = plotDataRef.minX + plotDataRef.sizeX;
-			double maxY = plotDataRef.minY + plotDataRef.sizeY;
+			// The bounds come from the legend position and size in propsRef, where Draw paints.
+			double minX = propsRef.pos.x;
+			double minY = propsRef.pos.y - propsRef.size.y;
+			double maxX = propsRef.pos.x + propsRef.size.x;
+			double maxY = propsRef.pos.y;
 			return new V2DBoundingBox(new BBox2(minX, minY, maxX, maxY));
 		}
 
