@@ -135,6 +135,28 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             Assert.Equal(1.0 - 0.25 / 2.49, detail.ResultsFValCalc.Value_f_Rsi, 3);
         }
 
+        // A detail whose first calculation is refused (no zone yet: the calc-region check fails) and which is then
+        // drawn and calculated again gives the wall's hand result (the refused mesh was kept, so the second run
+        // skipped the check and calculated on it).
+        [Fact]
+        public void CalculationAfterARefusedOneIsTheHandResult()
+        {
+            IView view;
+            PsiDetailElement detail = Detail(out view);
+            detail.PsiProps.CalcType = ePsiThermTypeOfCalculation.psiValue;
+            detail.PsiProps.CalcPsiDeltaTemType = ePsiThermTypeOfDeltaTemperature.automatic;
+            detail.PsiProps.CalcWithFemCalculation = true;
+            detail.ExternCalc(view, false);
+
+            Zone(detail, Poly(0, 0, 0.2, 0, 0.2, 1, 0, 1), 1.0);
+            Zone(detail, Poly(0.2, 0, 0.3, 0, 0.3, 1, 0.2, 1), 0.05);
+            Assert.True(detail.CreateHeatBoundary(BoundaryType.inside, Poly(0, 1, 0, 0), System.Drawing.Color.Red, "i", 20, 0.13, 20, 0.25));
+            Assert.True(detail.CreateHeatBoundary(BoundaryType.outside, Poly(0.3, 0, 0.3, 1), System.Drawing.Color.Blue, "e", -5, 0.04, -5, 0.04));
+            detail.ExternCalc(view, false);
+
+            Assert.Equal(25.0 / 2.37, detail.FemHeat2D.HeatFlowPerMeter, 3);
+        }
+
         // An outside corner of two 0.3 m walls (lambda 0.5), inside 20 °C (f Rsi 0.25), outside -5 °C: the plain
         // wall has fRsi 1 - 0.25 / (0.25 + 0.6 + 0.04) = 0.719 by hand; the corner's coldest inside point is the
         // inner corner, and its fRsi lies below the plain wall's.
