@@ -157,6 +157,23 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             Assert.Equal(25.0 / 2.37, detail.FemHeat2D.HeatFlowPerMeter, 3);
         }
 
+        // The heat-flow arrows of a calculated wall: the flow plot they are drawn from is made from the solved model
+        // (it was made only while there was no solver, so a solved model never got one).
+        [Fact]
+        public void SolvedWallGetsItsHeatFlowPlot()
+        {
+            IView view;
+            PsiDetailElement detail = Wall(out view);
+            detail.PsiProps.CalcType = ePsiThermTypeOfCalculation.psiValue;
+            detail.PsiProps.CalcWithFemCalculation = true;
+            detail.ExternCalc(view, false);
+            Assert.Null(detail.FlowPlot);
+
+            detail.CalcHeatFlowVectors();
+
+            Assert.NotNull(detail.FlowPlot);
+        }
+
         // An outside corner of two 0.3 m walls (lambda 0.5), inside 20 °C (f Rsi 0.25), outside -5 °C: the plain
         // wall has fRsi 1 - 0.25 / (0.25 + 0.6 + 0.04) = 0.719 by hand; the corner's coldest inside point is the
         // inner corner, and its fRsi lies below the plain wall's.
