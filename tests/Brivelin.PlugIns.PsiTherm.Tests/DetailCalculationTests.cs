@@ -174,6 +174,16 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             Assert.NotNull(detail.FlowPlot);
         }
 
+        // A copy of the detail's settings keeps the largest finite element size the user set.
+        [Fact]
+        public void CopiedSettingsKeepTheMaximumElementSize()
+        {
+            PsiDetailProperties props = new PsiDetailProperties(typeof(PsiDetailElement), 0);
+            props.CalcMaxFiniteElementSize = 0.2;
+
+            Assert.Equal(0.2, ((PsiDetailProperties)props.Clone()).CalcMaxFiniteElementSize, 6);
+        }
+
         // An outside corner of two 0.3 m walls (lambda 0.5), inside 20 °C (f Rsi 0.25), outside -5 °C: the plain
         // wall has fRsi 1 - 0.25 / (0.25 + 0.6 + 0.04) = 0.719 by hand; the corner's coldest inside point is the
         // inner corner, and its fRsi lies below the plain wall's.
