@@ -148,11 +148,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
                         Matrix4 matrix = eventArgs.Data as Matrix4;
                         if (matrix != null)
                         {
-                            // A scale whose first or sixth matrix entry is below -0.999 is treated
-                            // as a mirror. The point order is reversed so that the boundary keeps
-                            // its running direction, and with it the side its arrows and labels
-                            // face. The method then returns at once and skips the break.
-                            if (matrix[0] < -0.999 || matrix[5] < -0.999)
+                            // A scale whose 2D linear part (entries 0, 1, 4 and 5) has a negative
+                            // determinant is a mirror. The point order is reversed so that the
+                            // boundary keeps its running direction, and with it the side its arrows
+                            // and labels face. The method then returns at once and skips the break.
+                            if (matrix[0] * matrix[5] - matrix[1] * matrix[4] < 0)
                             {
                                 // Reversal reads from a copy. Writing in place would overwrite
                                 // points that later indices still need to read.

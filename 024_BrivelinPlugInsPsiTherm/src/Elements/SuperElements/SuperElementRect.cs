@@ -242,10 +242,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
                 //mirror?
                 if (null != matrix)
                 {
-                    // A diagonal entry close to -1 is taken as a mirror in x or y. Reverting keeps
-                    // the point order consistent after mirroring. For example, matrix[0] = -1
-                    // (mirror in x) triggers the revert, but -0.5 does not.
-                    if (matrix[0] < -0.999 || matrix[5] < -0.999)
+                    // A negative determinant of the 2D linear part (entries 0, 1, 4 and 5) is a
+                    // mirror. Reverting keeps the point order consistent after mirroring; a
+                    // rotation by 180 degrees is no mirror.
+                    if (matrix[0] * matrix[5] - matrix[1] * matrix[4] < 0)
                         poly2Ex.Revert();
                 }
             }
