@@ -64,6 +64,28 @@ public class ShippedCatalogTests
     }
 
     [Fact]
+    public void CenterViewInChunkEditDialogLeavesTheObjectUnturned()
+    {
+        string file = ShippedBoxCopy();
+        try
+        {
+            // As the catalog's Edit Info: the center view button only shows the whole object.
+            using (ChunkEditDialog dialog = new ChunkEditDialog(file))
+            {
+                dialog.Show();
+                ISceneNode node = ((Brivelin.Preview.BrivelinPreview)dialog.Controls.Find("mPreview", true)[0]).CurrentObject;
+                string before = node.TransformControl.GetTransform().Matrix.ToString();
+                ((Button)dialog.Controls.Find("mCenterViewButton", true)[0]).PerformClick();
+                Assert.Equal(before, node.TransformControl.GetTransform().Matrix.ToString());
+            }
+        }
+        finally
+        {
+            File.Delete(file);
+        }
+    }
+
+    [Fact]
     public void SnapPointsOfAnObjectWrittenAndReadAgainTwiceAreTheSaved()
     {
         string file = ShippedBoxCopy();
