@@ -1040,7 +1040,10 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                     memoryStream = new MemoryStream(Convert.FromBase64String(base64String));
                     if (memoryStream.Length > 0L)
                     {
-                        catalogTreeNodeProducer.SmallIcon = Image.FromStream(memoryStream);
+                        using (Image image = Image.FromStream(memoryStream))
+                        {
+                            catalogTreeNodeProducer.SmallIcon = new Bitmap(image);
+                        }
                     }
                 }
                 catch (Exception ex)
@@ -1064,7 +1067,10 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                     memoryStream = new MemoryStream(Convert.FromBase64String(value));
                     if (memoryStream.Length > 0L)
                     {
-                        catalogTreeNodeProducer.Logo = Image.FromStream(memoryStream);
+                        using (Image image = Image.FromStream(memoryStream))
+                        {
+                            catalogTreeNodeProducer.Logo = new Bitmap(image);
+                        }
                     }
                 }
                 catch (Exception ex2)
