@@ -105,6 +105,11 @@ namespace Brivelin.CyCatalog
 			if (e.Result != DialogResult.OK) return;
 
 			bool hr = preview.SaveObject(preview.CurrentObject, this.path);
+			if (!hr)
+			{
+				CyUtil.Logging.Log(this, "OnFinishingDialog", this.path, CyUtil.LoggingType.Error);
+				e.Cancel = true;
+			}
 		}
 		#endregion
 	
