@@ -1150,13 +1150,15 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                             if (Path.GetExtension(path).EndsWith(CP.L(16393)))
                             {
                                 FileInfo fileInfo = new FileInfo(path);
-                                Stream stream = fileInfo.OpenRead();
-                                BinaryReader binaryReader = new BinaryReader(stream);
-                                catalogTreeNodeProduct.PdfData = new byte[stream.Length];
-                                // Reads the whole file in one call, and the length is cast to int,
-                                // so the file must fit an int-sized byte array.
-                                int num = binaryReader.Read(catalogTreeNodeProduct.PdfData, 0, (int)stream.Length);
-                                stream.Close();
+                                using (Stream stream = fileInfo.OpenRead())
+                                {
+                                    BinaryReader binaryReader = new BinaryReader(stream);
+                                    catalogTreeNodeProduct.PdfData = new byte[stream.Length];
+                                    // Reads the whole file in one call, and the length is cast to int,
+                                    // so the file must fit an int-sized byte array.
+                                    int num = binaryReader.Read(catalogTreeNodeProduct.PdfData, 0, (int)stream.Length);
+                                    stream.Close();
+                                }
                             }
                         }
                         xPathNavigator.MoveToParent();
