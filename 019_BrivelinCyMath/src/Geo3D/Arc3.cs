@@ -273,7 +273,7 @@ namespace Brivelin.CyMath.Geo3D
 			// rotating about itself would leave it unchanged anyway.
 			if (!this.normal.NearEqual(axis))
 			{
-				this.normal.Rotate(new Vector3(0, 0, 0), axis, sinAngle, cosAngle);
+				this.normal.Rotate(Vector3.zeroVector, axis, sinAngle, cosAngle);
 				// Normalizing removes length drift from the rotation; the returned length is not
 				// used.
 				double l = this.normal.Normalize();

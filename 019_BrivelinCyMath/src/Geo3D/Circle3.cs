@@ -156,7 +156,7 @@ namespace Brivelin.CyMath.Geo3D
 			// here.
 			if (!this.normal.NearEqual(axis))
 			{
-				this.normal.Rotate(new Vector3(0, 0, 0), axis, sinAngle, cosAngle);
+				this.normal.Rotate(Vector3.zeroVector, axis, sinAngle, cosAngle);
 			}
 
 		} // Rotate(center, axis, angle)
@@ -249,7 +249,7 @@ namespace Brivelin.CyMath.Geo3D
 			Matrix4 p2d = plane.CreateInverseMatrix();
 
 			Geo2D.Circle2 c2 = new Geo2D.Circle2(
-				new Vector2(new Vector3(0, 0, 0)),
+				new Vector2(0, 0),
 				this.radius);
 			Poly3 d = new Poly3(c2.Discretize(numberOfSegments));
 			d.Transform(p2d.Inverse());

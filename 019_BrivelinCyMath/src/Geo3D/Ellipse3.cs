@@ -203,7 +203,7 @@ namespace Brivelin.CyMath.Geo3D
 			// renormalized.
 			if (!this.normal.NearEqual(axis))
 			{
-				this.normal.Rotate(new Vector3(0, 0, 0), axis, sinAngle, cosAngle);
+				this.normal.Rotate(Vector3.zeroVector, axis, sinAngle, cosAngle);
 			}
 
 		} // Rotate(center, axis, angle)

@@ -1094,7 +1094,7 @@ namespace Brivelin.CyMath.Geo3D
                 return true;
             }
 
-            Plane normal = cnt == 2 ? new Plane( new Vector3( 0, 0, 1 ), 0 ) : GetPolygonPlane();
+            Plane normal = cnt == 2 ? Plane.planeXY : GetPolygonPlane();
 
             // With two points only x and y are shifted and z is kept, so a sloping line keeps its
             // heights.
@@ -1204,7 +1204,7 @@ namespace Brivelin.CyMath.Geo3D
                     "A distance must be specified for each edge." );
             }
 
-            Plane normal = cnt == 2 ? new Plane( new Vector3( 0, 0, 1 ), 0 ) : GetPolygonPlane();
+            Plane normal = cnt == 2 ? Plane.planeXY : GetPolygonPlane();
 
             if ( cnt == 2 )
             {
