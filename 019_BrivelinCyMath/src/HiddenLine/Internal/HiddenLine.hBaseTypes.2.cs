@@ -845,13 +845,12 @@ namespace Brivelin.CyMath.HiddenLine.Tools
 				_i = 0;
 				while (_i < m_points.Count)
 				{
-					int j = 0;
 					// _count[_i] shrinks while the trace runs, so the loop re-reads it and each
 					// remaining edge starts a new polyline.
-					for (; j < _count[_i]; )
+					while (_count[_i] > 0)
 					{
 						int _kf = 0;
-						this.TracePolyLine(_i, _segments[_i][j], ref _segments, ref _count, ref _kf, ref _Hmap);
+						this.TracePolyLine(_i, _segments[_i][0], ref _segments, ref _count, ref _kf, ref _Hmap);
 
 						if (_kf > 1)
 						{
