@@ -812,11 +812,12 @@ namespace Brivelin.CyMath {
 			double long2 = -longitude * 360 / (2 * Math.PI);
 			// Floors the Modified Julian Date. The cast truncates toward zero, so negative values need the extra
 			// decrement.
-			double djd = (int)(d + 51544.5);
-			if( djd > d + 51544.5 ) {
+			double mjd = d + 51544.5;
+			double djd = (int)mjd;
+			if( djd > mjd ) {
 				djd--;
 			}
-			dfrac = (d + 51544.5 - djd) * 24;
+			dfrac = (mjd - djd) * 24;
 			double t2 = (djd - 51544.5) / 36525;
 			double tsid = 6.697374558 + 1.0027379093 * dfrac + (8640184.812866 + (0.093104 - 0.0000062 * t2) * t2) * t2 / 3600;
 			// Local sidereal time in hours within [0, 24). Dividing by 15 turns degrees into
