@@ -204,11 +204,7 @@ namespace DraraLio
     }
     internal void RaiseOnCalculate(string message, object data)
     {
-      MeFemThermEvents.OnCalculateEventHandler handler = OnCalculate;
-      if (handler != null)
-      {
-        handler(new MeFemEventArgs(message, this, data));
-      }
+      RaiseOnCalculate(new MeFemEventArgs(message, this, data));
     }
     #region elementstiffnessmatrix
     /// <summary>

@@ -212,19 +212,7 @@ namespace DraraLio.FemTopology
         /// <param name="tag">附加数据</param>
         internal void ReportProgress(string text, object tag)
         {
-            if (m_worker != null)
-            {
-                m_worker.ReportProgress(0, new MeFemEventArgs(text, this, tag));
-                System.Windows.Forms.Application.DoEvents();
-            }
-            else
-            {
-                MeFemThermEvents.OnCalculateEventHandler handler = OnCalculateEvent;
-                if (handler != null)
-                {
-                    handler(new MeFemEventArgs(text, this, tag));
-                }
-            }
+            ReportProgress(new MeFemEventArgs(text, this, tag));
         }
         #endregion
 
