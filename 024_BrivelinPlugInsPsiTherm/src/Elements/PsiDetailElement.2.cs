@@ -77,12 +77,13 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
 		internal void CalcHeatFlowVectors()
 		{
-			// The plot is created only when the flow plot does not exist yet.
+			// The plot is created only when the flow plot does not exist yet; GetFlowPlot then
+			// calculates its arrows.
 			if (flowPlot == null)
 			{
 				this.GetFlowPlot();
 			}
-			if (flowPlot != null)
+			else
 			{
 				float drawHeatFlowArrowGridDist = (float)PsiProps.DrawHeatFlowArrowGridDist;
 				float drawHeatFlowArrowMaxLen = (float)PsiProps.DrawHeatFlowArrowMaxLen;
