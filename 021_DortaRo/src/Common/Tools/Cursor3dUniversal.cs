@@ -951,7 +951,6 @@ namespace DortaRo.Common.Tools
                 double t1 = theTool.CrossSectionWidth;
                 double t2 = theTool.CrossSectionHeight;
                 double t3 = 0.005;    //Correction to avoid overlapping surfaces for tesselator
-                double tArrow = 0.2;
 
                 var facePolys = sModel.FacesPolys();
                 Triangle3List triangles = null;
@@ -1037,9 +1036,7 @@ namespace DortaRo.Common.Tools
 
                         if (FlagSet.AnyFlagsSet(theCursorFlags, Cursor3dUniversalFlags.barEleArrowOnEnd))
                         {
-                            // tArrow is declared outside the axis loop, so it is reset to its
-                            // default for each axis before it may be shortened.
-                            tArrow = 0.2;
+                            double tArrow = 0.2;
                             if (tArrow > tt + .1)
                                 tArrow = 0.3 * tt;
                             // Same layout as the bar body: the block is enlarged by t3 and
@@ -1080,7 +1077,6 @@ namespace DortaRo.Common.Tools
                 return;
 
             double t3 = 0.005;    //Correction to avoid overlapping surfaces for tesselator
-            double tArrow = 0.2;
 
             var facePolys = sModel.FacesPolys();
 
@@ -1120,7 +1116,7 @@ namespace DortaRo.Common.Tools
 
                 if (FlagSet.AnyFlagsSet(theCursorFlags, Cursor3dUniversalFlags.barEleArrowOnEnd))
                 {
-                    tArrow = 0.2;
+                    double tArrow = 0.2;
                     if (tArrow > tt + .1)
                         tArrow = 0.3 * tt;
                     // The arrow block uses the same enlarged and recentred placement as in the 3D
