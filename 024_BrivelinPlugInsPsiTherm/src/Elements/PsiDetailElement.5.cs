@@ -458,8 +458,6 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 {
                     if (superElement.SuperProps.IsWindow4108 == true)
                     {
-                        bool isPointInside = false;
-
                         foreach (Poly2Ex poly2Ex in area.ip)
                         {
                             foreach (Poly2 poly2 in poly2Ex.Contours)
@@ -471,7 +469,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                                 }
 
                                 // Prüfung, ob Punkt auf Kante liegt
-                                for (int i = 0; i < poly2.Points.Count && isPointInside == false; i++)
+                                for (int i = 0; i < poly2.Points.Count; i++)
                                 {
                                     int i2 = (i + 1) % poly2.Points.Count;
 
