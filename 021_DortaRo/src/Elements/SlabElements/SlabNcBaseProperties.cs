@@ -234,7 +234,7 @@ namespace DortaRo.Elements.SlabElements
         /// </summary>
         public virtual Vector3 GetSweepVector(Matrix34 refPlaneMatrix, double thickness)
         {
-            Vector3 sweepVec = new Vector3(0, 0, 1);
+            Vector3 sweepVec = new Vector3(0, 0, 1) * thickness;
             if (sweepDirection == eSlabSweepDirection.global_verticalmiddle)
             {
                 // calculate sweep length taken into account the angle of the pitch of the roof. thickness is interpreted as a vertical distance from the current point
@@ -257,11 +257,9 @@ namespace DortaRo.Elements.SlabElements
 
                     }
                 }
-                sweepVec = sweepVec * thickness;
             }
             else
             {
-                sweepVec = sweepVec * thickness;
                 if (refPlaneMatrix == null) return sweepVec;
             }
             return refPlaneMatrix.MultNormalNotNormalize(sweepVec);
