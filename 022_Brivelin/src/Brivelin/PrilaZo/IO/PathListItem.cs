@@ -156,8 +156,8 @@ namespace Brivelin.PrilaZo.IO
 			if(String.Compare(filePath.Substring(0, _path.Length), _path, true) == 0)
 			{
 				String relativePath = filePath.Substring(_path.Length, filePath.Length - _path.Length);
-				if(relativePath.Length > 0 && _path.Length > 0 && RemoveLeadingSeperatorChar(relativePath) == relativePath &&
-					RemoveLeadingSeperatorChar(_path.Substring(_path.Length - 1)).Length > 0) return null;
+				if(relativePath.Length > 0 && _path.Length > 0 && !IsSeperatorChar(relativePath[0]) &&
+					!IsSeperatorChar(_path[_path.Length - 1])) return null;
 				// The result is the marker character joined with the remainder, the form
 				// GetAbsolutePath turns back into a full path.
 				return System.IO.Path.Combine( new String(GlobalConfig.RelativePathAsteriskChar, 1), RemoveLeadingSeperatorChar(relativePath));
@@ -180,8 +180,8 @@ namespace Brivelin.PrilaZo.IO
 			if(String.Compare(_path.Substring(0, basePath.Length), basePath, true) == 0)
 			{
 				String subPath = _path.Substring(basePath.Length, _path.Length - basePath.Length);
-				if(subPath.Length > 0 && basePath.Length > 0 && RemoveLeadingSeperatorChar(subPath) == subPath &&
-					RemoveLeadingSeperatorChar(basePath.Substring(basePath.Length - 1)).Length > 0) return null;
+				if(subPath.Length > 0 && basePath.Length > 0 && !IsSeperatorChar(subPath[0]) &&
+					!IsSeperatorChar(basePath[basePath.Length - 1])) return null;
 				return RemoveLeadingSeperatorChar(subPath);
 			}
 			return null;			
@@ -210,13 +210,18 @@ namespace Brivelin.PrilaZo.IO
 
 			// Only one leading character is removed, so a path starting with two separators still
 			// keeps one.
-			if(path[0] == System.IO.Path.DirectorySeparatorChar || 
-				path[0] == System.IO.Path.AltDirectorySeparatorChar ||
-				path[0] == System.IO.Path.VolumeSeparatorChar ||
-				path[0] == '/')
+			if(IsSeperatorChar(path[0]))
 				return path.Remove(0, 1);
 
 			return path;
+		}
+
+		private static bool IsSeperatorChar(char c)
+		{
+			return c == System.IO.Path.DirectorySeparatorChar || 
+				c == System.IO.Path.AltDirectorySeparatorChar ||
+				c == System.IO.Path.VolumeSeparatorChar ||
+				c == '/';
 		}
 
 		/// <summary>
