@@ -534,8 +534,9 @@ namespace Brivelin.CyCatalog.Addresses {
 
             // behält nur die korrekten Regionen ohne Leerstellen
 			foreach (string region in tmpRegions) {
-				if (!string.IsNullOrEmpty(region) && federalStates.GetByKey(region) != null) {
-					result.WorkingRadius.Add(federalStates.GetByKey(region).ToString());
+				object federalState = string.IsNullOrEmpty(region) ? null : federalStates.GetByKey(region);
+				if (federalState != null) {
+					result.WorkingRadius.Add(federalState.ToString());
 				}
 			}
 
