@@ -19,6 +19,12 @@ namespace Brivelin.CyCatalog.Addresses {
 		private const char sep = ';'; // many keys can be provided with a single attribute by seperating them with a ";"
 
 		/// <summary>
+		/// The address elements: the children of DocumentElement and of its MapBusiness element, where
+		/// AddAdressToDatabase saves.
+		/// </summary>
+		private const string addressNodesXPath = "/DocumentElement/*[not(self::MapBusiness)] | /DocumentElement/MapBusiness/*";
+
+		/// <summary>
 		/// Initializes a new instance of the <see cref="AddressDataHandler"/> class.
 		/// </summary>
 		public AddressDataHandler() {
@@ -170,9 +176,8 @@ namespace Brivelin.CyCatalog.Addresses {
 			if (!string.IsNullOrEmpty(databasePath)) {
 				if (System.IO.File.Exists(databasePath)) {
 					System.Xml.XPath.XPathDocument doc_business = new System.Xml.XPath.XPathDocument(databasePath);
-					// This reads every child of DocumentElement and of its MapBusiness element, where
-					// AddAdressToDatabase saves. Each becomes one AddressData, whatever its element name.
-					System.Xml.XPath.XPathNodeIterator nit_business = doc_business.CreateNavigator().Select("/DocumentElement/*[not(self::MapBusiness)] | /DocumentElement/MapBusiness/*");
+					// Each address element becomes one AddressData, whatever its element name.
+					System.Xml.XPath.XPathNodeIterator nit_business = doc_business.CreateNavigator().Select(addressNodesXPath);
 
 					while (nit_business.MoveNext()) {
 						resultList.Add(GetAddressData(nit_business.Current));
@@ -194,7 +199,7 @@ namespace Brivelin.CyCatalog.Addresses {
 			if (!string.IsNullOrEmpty(databasePath)) {
 				if (System.IO.File.Exists(databasePath)) {
 					System.Xml.XPath.XPathDocument doc_business = new System.Xml.XPath.XPathDocument(databasePath);
-					System.Xml.XPath.XPathNodeIterator nit_root = doc_business.CreateNavigator().Select("/DocumentElement/*[not(self::MapBusiness)] | /DocumentElement/MapBusiness/*");
+					System.Xml.XPath.XPathNodeIterator nit_root = doc_business.CreateNavigator().Select(addressNodesXPath);
 
 					// Each address is tested on its own. Its first "Occupationgroup" child
 					// supplies the ids for the region, occupation and category filters.
