@@ -194,9 +194,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
 
 			if (matrix != null) {
 				bool needToRevert = NeedToRevert(matrix);
-				// The outline is reversed whatever needToRevert says, while the bound polys below
-				// are reversed only for a mirroring matrix.
-				this.Polygon.Revert();
+				// The outline, like the bound polys below, is reversed only for a mirroring
+				// matrix.
+				if (needToRevert) {
+					this.Polygon.Revert();
+				}
 
 
 
