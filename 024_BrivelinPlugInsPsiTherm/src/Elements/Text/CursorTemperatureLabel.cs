@@ -200,6 +200,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Text
                     p2dBox.Points.RemoveAt(p2dBox.Points.Count - 1);
                     int step6 = p2dBox.Points.Add(isResult.Intersection3);
                 }
+                else
+                {
+                    // The leader does not cross the lower edge, so it ends at the first box corner.
+                    p2dBox.Points.RemoveAt(p2dBox.Points.Count - 1);
+                }
                 int step1 = p2dBox.Points.Add(labelPos - (labelWidth * (0.5 * szHeight)) - (labelHeight * (0.5 * szWidth)));
                 int step2 = p2dBox.Points.Add(labelPos - (labelWidth * (0.5 * szHeight)) + (labelHeight * (0.5 * szWidth)));
                 int step3 = p2dBox.Points.Add(labelPos + (labelWidth * (0.5 * szHeight)) + (labelHeight * (0.5 * szWidth)));
@@ -209,6 +214,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Text
                     // Closes the loop back at the intersection point so the outline returns to
                     // where the leader meets the box.
                     int step5 = p2dBox.Points.Add(isResult.Intersection3);
+                }
+                else
+                {
+                    int step5 = p2dBox.Points.Add(labelPos - (labelWidth * (0.5 * szHeight)) - (labelHeight * (0.5 * szWidth)));
                 }
 
             }
