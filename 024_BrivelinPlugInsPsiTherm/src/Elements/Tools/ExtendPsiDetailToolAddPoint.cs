@@ -142,9 +142,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 		{
 			//Set the statusbar text
             if (Count < 1)
-                Brivelin.CyCore.Application.StatusbarText = String.Format("P2.FirstPointTxt", new object[] { ResourceHelper.GetString("BaseProperties.GroupEntryPoint"), CyMath.Util.Round(CurrentPoint.x, 2), CyMath.Util.Round(CurrentPoint.y, 2), CyMath.Util.Round(CurrentPoint.z, 2) });
+                Brivelin.CyCore.Application.StatusbarText = String.Format(ResourceHelper.GetString("P2.FirstPointTxt"), new object[] { ResourceHelper.GetString("BaseProperties.GroupEntryPoint"), CyMath.Util.Round(CurrentPoint.x, 2), CyMath.Util.Round(CurrentPoint.y, 2), CyMath.Util.Round(CurrentPoint.z, 2) });
             else
-                Brivelin.CyCore.Application.StatusbarText = String.Format("P2.FirstPointTxt", new object[] { ResourceHelper.GetString("BaseProperties.Point"), CyMath.Util.Round(CurrentPoint.x, 2), CyMath.Util.Round(CurrentPoint.y, 2), CyMath.Util.Round(CurrentPoint.z, 2) });
+                Brivelin.CyCore.Application.StatusbarText = String.Format(ResourceHelper.GetString("P2.FirstPointTxt"), new object[] { ResourceHelper.GetString("BaseProperties.Point"), CyMath.Util.Round(CurrentPoint.x, 2), CyMath.Util.Round(CurrentPoint.y, 2), CyMath.Util.Round(CurrentPoint.z, 2) });
 
 		}
 
@@ -225,7 +225,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 
 					this.FindNearPolyLines(startPoint, tolerance);
                     // A click on no edge leaves the tool waiting for another first point.
-                    if (bogl.Count == 0) return Tool.Result.Continue;
+                    if (bogl.Count == 0) { this.Points.Clear(); this.Count = 0; return Tool.Result.Continue; }
 
 					if (this.bogl.Count > 0)
 					{
