@@ -118,6 +118,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 
          IsVisualizingOptionControl = showOptionsControl;
 
+         startViewMap = viewMap;
+
          bool doFalse = false;
          ViewMan2D psiView = startViewMap.ViewMan as ViewMan2D;
          if (psiView != null)
@@ -141,10 +143,6 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 
          if (cursor == null)
             SetCursor();
-
-         // startViewMap is assigned only after it was already read above. The detail lookup
-         // therefore sees the value the base constructor set.
-         startViewMap = viewMap;
       }
 
 
@@ -210,7 +208,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
          try
          {
             ViewMap2D psiViewMap = viewMap as ViewMap2D;
-            if (viewMap != null)
+            if (psiViewMap != null)
             {
                int dX = e.X;
                int dY = e.Y;
@@ -611,6 +609,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
       {
          // The detail's foil is assumed to be a BGroup. A missing detail makes this throw in the
          // constructor.
+         m_psiDetailPoly2List.Clear();
          LocationHelper.ToPoly2List(m_psiDetailPoly2List, ((BGroup)m_psiDetailElement.Foil).BaseObjectList);
       }
 
@@ -860,6 +859,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
             // Every element goes into one ResizeObjects call, so the whole move is a single undo
             // step.
             document.ResizeObjects(objOri, objNew, true);
+
+            // Snap polygons follow the moved geometry.
+            FillStartedList();
 
          }
          finally
