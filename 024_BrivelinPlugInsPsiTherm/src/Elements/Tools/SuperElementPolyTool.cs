@@ -372,7 +372,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                 }
                 supElem.ParentObj.AddReferenceToSuperelement(supElem);
 
-                vm.ViewVisibilities.SetBaseObjectTypeVisible(typeof(SuperElementPoly));
+                if (vm != null)
+                {
+                    vm.ViewVisibilities.SetBaseObjectTypeVisible(typeof(SuperElementPoly));
+                }
 
                 // if this is view specific element, do undo correctly
                 if (supElem.IsViewSpecific == true)
