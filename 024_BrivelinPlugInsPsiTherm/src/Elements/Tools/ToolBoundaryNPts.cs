@@ -255,7 +255,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                 boundElem.ParentObj = detailParentObj;
                 boundElem.ParentObj.AddReferenceToSuperelement(boundElem);
 
-                vm.ViewVisibilities.SetBaseObjectTypeVisible(typeof(BoundaryElement));
+                if (vm != null)
+                {
+                    vm.ViewVisibilities.SetBaseObjectTypeVisible(typeof(BoundaryElement));
+                }
 
 			    if (boundElem.IsViewSpecific == true)
                 {
