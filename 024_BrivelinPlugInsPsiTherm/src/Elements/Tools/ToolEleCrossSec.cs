@@ -125,7 +125,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools {
         }
 
         /// <summary>
-        /// Shows the property dialog on a temporary heat source element built from the current
+        /// Shows the property dialog on a temporary cross section element built from the current
         /// settings; on OK its values are copied back into the tool's own properties, so the next
         /// placement and the cursor use them. Returns false on cancel or when the start view is not
         /// 2D.
@@ -136,8 +136,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools {
             }
             //Create helper element
             Poly3 shape = shapeProps.GetShapePoly();
-            Filled2DProperties largeElementProps = new Filled2DProperties(typeof(HeatSourceElement), 0);
-            HeatSourceElement largeElement = new HeatSourceElement(document, true, shape, largeElementProps, superBaseProps, shapeProps);
+            Filled2DProperties largeElementProps = new Filled2DProperties(typeof(SuperCrossSecElement), 0);
+            SuperCrossSecElement largeElement = new SuperCrossSecElement(document, true, shape, largeElementProps, superBaseProps, shapeProps);
             PsiDetailElement oldParentObj = PsiDetailElement.Find(startViewMap.ViewFoil.BaseObjectList);
             if (largeElement.ShowDialog() == DialogResult.OK) {
                 shapeProps.CopyValuesFrom(largeElement.Shape2DProps);
