@@ -74,8 +74,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools {
             bool viewSpecific = viewMan.PrefersViewSpecific;
             //Creating polygon
             Poly3 shape = shapeProps.GetShapePoly();
-            // The polygon is moved only to the picked point; the toggled offset is not added here.
-            shape.Translate(CurrentPoint);
+            // The polygon is moved to the picked point plus the toggled offset shown by the cursor.
+            shape.Translate(CurrentPoint + ToggleOffset);
             Filled2DProperties graphicProps = new Filled2DProperties(typeof(HeatSourceElement), 0);
             HeatSourceElement superElement = new HeatSourceElement(document, true, shape,graphicProps,heatSourceProps,shapeProps);
             
