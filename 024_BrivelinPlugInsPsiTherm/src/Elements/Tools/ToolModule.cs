@@ -77,9 +77,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
             // Previews are switched off while the modal dialog is open and switched back on in
             // finally only if this call turned them off.
             bool hadViewMan = document.DisableAllViewMans(ViewManEnableToggleFlags.prv);
+            Forms.ModulePlaceHelper dialog = null;
+            bool entryOpen = false;
             try
             {
-                Forms.ModulePlaceHelper dialog = new Forms.ModulePlaceHelper();
+                dialog = new Forms.ModulePlaceHelper();
                 dialog.StartPosition = FormStartPosition.Manual;
 
                 dialog.Angle = angle;
@@ -127,6 +129,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 
                     // Insert, superelement link and reordering go into one undo entry.
                     bool invokeOpen = document.DocUndoManager.OpenEntry(UndoManager.UndoType.Default, undoText);
+                    entryOpen = true;
 
                     // The top view inserts into the target foil; other views insert exclusively
                     // into the start view.
@@ -151,14 +154,20 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                         document.ViewManInsert(mod, true);
                     }
                     
+                    entryOpen = false;
                     document.DocUndoManager.CloseEntry();
                     return Result.Ok;
                 }
                 // Cancelling the dialog inserts nothing and returns NoData.
                 return Result.NoData;
             }
-            catch
+            catch (System.Exception e)
             {
+                Logging.Log(this, e.StackTrace, LoggingType.Error);
+                if (entryOpen)
+                {
+                    document.DocUndoManager.CloseEntry();
+                }
             }
             finally
             {
@@ -166,9 +175,13 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                 {
                     document.EnableAllViewMans(true);
                 }
+                if (dialog != null)
+                {
+                    dialog.Dispose();
+                }
             }
-            // Reached only after an exception in the try, which also reports Ok.
-            return Result.Ok;
+            // Reached only after an exception in the try, which reports Error.
+            return Result.Error;
         }
 
         private void toolTransform(object sender, ModulePlaceHelper.ModuleTransEventArgs e)
@@ -209,6 +222,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                     timer = new System.Timers.Timer(500);
                     timer.Elapsed += new System.Timers.ElapsedEventHandler(timer_Elapsed);
                     timer.AutoReset = false;
+                    timer.SynchronizingObject = CurrentViewMap.ViewForm;
                     timer.Enabled = true;
                     break;
                 case ModulePlaceHelper.eTransformType.rot:
@@ -235,7 +249,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
         }
 
         /// <summary>
-        /// Runs on a thread-pool thread, not the UI thread.
+        /// Runs on the UI thread of the view form, which outlives the dialog.
         /// </summary>
         private void timer_Elapsed(object sender, System.Timers.ElapsedEventArgs e)
         {
