@@ -76,16 +76,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools {
                 ViewMan2D viewMan = currentViewMap.ViewMan as ViewMan2D;
                 if (viewMan == null)
                     return false;
-                // Any existing print box is removed first; a failing removal is ignored so the new
-                // box is still inserted.
+                // Any existing print box is removed once the new box is valid; a failing removal is
+                // ignored so the new box is still inserted.
                 PsiPrintBoxElement oldPrintBox = PsiPrintBoxElement.Find(currentViewMap.ViewFoil);
-                if (oldPrintBox != null) {
-                    try {
-                        document.Remove(oldPrintBox);
-                    }
-                    catch {
-                    }
-                }
 
                 bool viewSpecific = viewMan.PrefersViewSpecific;
 
@@ -111,6 +104,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools {
                         if (rectPrintBox == null) {
                             return false;
                         }
+                        RemoveOldPrintBox(oldPrintBox);
                         //insert the rect into the document
                         if (rectPrintBox.IsViewSpecific)
                             document.InsertExclusively(rectPrintBox, startViewMap, undoText);
@@ -131,6 +125,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools {
                         if (rectPrintBox_ == null) {
                             return false;
                         }
+                        RemoveOldPrintBox(oldPrintBox);
                         //insert the rect into the document
                         if (rectPrintBox_.IsViewSpecific)
                             document.InsertExclusively(rectPrintBox_, startViewMap, undoText);
@@ -147,6 +142,16 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools {
                 // print box.
                 Logging.Log(this, ex.StackTrace, LoggingType.Debug);
                 return false;
+            }
+        }
+
+        private void RemoveOldPrintBox(PsiPrintBoxElement oldPrintBox) {
+            if (oldPrintBox != null) {
+                try {
+                    document.Remove(oldPrintBox);
+                }
+                catch {
+                }
             }
         }
     }
