@@ -286,7 +286,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
             bool prefersViewSpecific = vm2D.PrefersViewSpecific;
          
             // Makes sure the new element is visible in this view even if the type had been hidden.
-            vm2D.ViewVisibilities.SetBaseObjectTypeVisible(typeof(SuperElementRect));
+            vm2D.ViewVisibilities.SetBaseObjectTypeVisible(typeof(SuperElementPoly));
          
             RectType type = this.Type;
             switch (type)
