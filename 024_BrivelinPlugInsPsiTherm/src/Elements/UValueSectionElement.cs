@@ -195,6 +195,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
             startPoint.RotateZ(center, angle);
             endPoint.RotateZ(center, angle);
+            ConstructSolidGeometry();
 
             Document.ViewManInsert(this, true);
         }
@@ -217,6 +218,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             Vector3 h = new Vector3(startPoint);
             startPoint = endPoint;
             endPoint = h;
+            ConstructSolidGeometry();
 
             Document.ViewManInsert(this, true);
         }
@@ -560,7 +562,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                         }
                     }
 
-                    if (matIntersect.Count < 0)
+                    if (matIntersect.Count <= 0)
                         return false;
 
                     // 2. Sort intersections with ascending distance along the axis
