@@ -99,7 +99,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 			// values.
 			if (des.material == null)
 			{
-				des.material = this.material.Clone() as AECMaterial;
+				des.material = this.material == null ? null : this.material.Clone() as AECMaterial;
 			} 
 			else 
 			{
