@@ -587,7 +587,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         int pi0 = p.Points.Add(new Vector2(-offs, -w1));
         int pi1 = p.Points.Add(new Vector2((width - len2), -w1));
         int pi2 = p.Points.Add(new Vector2((width - len2), -w1 - w2));
-        int pi3 = p.Points.Add(new Vector2((width), 0.0));
+        int pi3 = p.Points.Add(new Vector2((len), 0.0));
         int pi4 = p.Points.Add(new Vector2((width - len2), w1 + w2));
         int pi5 = p.Points.Add(new Vector2((width - len2), w1));
         int pi6 = p.Points.Add(new Vector2(-offs, w1));
