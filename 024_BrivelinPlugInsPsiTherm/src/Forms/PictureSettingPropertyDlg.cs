@@ -252,8 +252,8 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
         private void Init()
         {
             // One combo entry is added per distinct BitmapType, taken from the first setting of
-            // that type and in list order. cbType_ValueChanged uses the selected combo index as
-            // the index into m_lstPropeties.
+            // that type and in list order. cbType_ValueChanged maps the selected combo index back
+            // to that first setting in m_lstPropeties.
             List<PictureSetting.BitmapType> lstTypeAssi = new List<PictureSetting.BitmapType>();
             foreach (PictureSettingProperties setting in m_lstPropeties)
             {
@@ -412,7 +412,20 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             if (cbSelectedType.SelectedIndex < 0 || cbSelectedType.SelectedIndex > m_lstPropeties.Count)
             { return; }
 
-            PictureSettingProperties curSetting = m_lstPropeties[cbSelectedType.SelectedIndex];
+            PictureSettingProperties curSetting = null;
+            List<PictureSetting.BitmapType> lstTypeAssi = new List<PictureSetting.BitmapType>();
+            foreach (PictureSettingProperties setting in m_lstPropeties)
+            {
+                if (!lstTypeAssi.Contains(setting.BitmapType))
+                {
+                    if (lstTypeAssi.Count == cbSelectedType.SelectedIndex)
+                    {
+                        curSetting = setting;
+                        break;
+                    }
+                    lstTypeAssi.Add(setting.BitmapType);
+                }
+            }
             if (curSetting == null)
             {
                 return;
