@@ -196,7 +196,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
         // This refers to m_psiDetailChanges itself, so the assignments below change the dialog's
         // working copy directly.
         PsiDetailProperties tmpPropsCopy = m_psiDetailChanges;
-        PsiClimaticConditions climConditions = new PsiClimaticConditions( tmpPropsCopy );
+        using( PsiClimaticConditions climConditions = new PsiClimaticConditions( tmpPropsCopy ) )
 
         if( climConditions.ShowDialog() == System.Windows.Forms.DialogResult.OK )
         {
@@ -479,7 +479,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
       // 
       // button_cancel
       // 
-      this.button_cancel.DialogResult = System.Windows.Forms.DialogResult.OK;
+      this.button_cancel.DialogResult = System.Windows.Forms.DialogResult.Cancel;
       resources.ApplyResources(this.button_cancel, "button_cancel");
       this.button_cancel.Name = "button_cancel";
       // 
