@@ -103,12 +103,14 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
         {           
             try
             {               
-                // Runs on the worker thread, so every exception is swallowed here; WorkerCompleted
-                // then reports success unless cancellation was flagged.
+                // Runs on the worker thread; exceptions reach WorkerCompleted through e.Error, and a
+                // false result is reported there as cancelled.
                 bool b = DoWork(e);
+                if (!b) e.Cancel = true;
             }
             catch
             {
+                throw;
             }
         }
 
