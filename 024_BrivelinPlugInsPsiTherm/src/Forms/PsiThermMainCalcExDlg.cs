@@ -8,6 +8,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
     public partial class PsiThermMainCalcExDlg : Brivelin.CyGUI.Base.CyDialog
     {
         private double limitConvergence;
+        private bool limitConvergenceApplied;
 
         public PsiThermMainCalcExDlg() : base(0)
         {
@@ -40,6 +41,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             set
             {
                 limitConvergence=value;
+                limitConvergenceApplied=false;
             }
         }
 
@@ -108,12 +110,15 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
         #region Controls-Events
 
             /// <summary>
-            /// Runs on every layout pass, not once, so each resize or re-layout resets the option
-            /// set from the stored field and discards any unsaved user choice. Only 1.0 and 2.0 map
+            /// Runs on every layout pass, but the option set is taken from the stored field only on
+            /// the first pass after it is set, so later re-layouts keep the user choice. Only 1.0 and 2.0 map
             /// to an option; any other stored value falls back to the first.
             /// </summary>
             private void MeshRefineExDlg_Layout(object sender,System.Windows.Forms.LayoutEventArgs e)
             {
+                if(!limitConvergenceApplied)
+                {
+                limitConvergenceApplied=true;
                 Double val=limitConvergence;
                 
                 if(System.Math.Abs(val-1.0)<0.000001)
@@ -127,6 +132,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 else
                 {
                     cboBreakingBoundary.CheckedIndex=0;
+                }
                 }
                 // Applies the enabled state of the refinement controls, because CheckedChanged
                 // does not fire when the check box already starts in its stored state.
