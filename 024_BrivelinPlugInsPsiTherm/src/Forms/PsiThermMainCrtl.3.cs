@@ -422,6 +422,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 				detailProps.PrintPixelHeight1 = theDialog.PrintPixelHeight1;
 				detailProps.PrintPixelWidth1 = theDialog.PrintPixelWidth1;
 			}
+			theDialog.Dispose();
 		}
 
 		private void OnBtnPrintoutErstellpruefung(object sender, System.EventArgs e)
