@@ -380,22 +380,24 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
 					{
 						return;
 					}
-					ModuleReplacementAssi assistant = new ModuleReplacementAssi();
-					assistant.Initialize(props, this._moduleReplacements);
-					if (assistant.ShowDialog() != DialogResult.OK)
+					using (ModuleReplacementAssi assistant = new ModuleReplacementAssi())
 					{
-						var cancelResult = this.UpdateDialogData(false);
-						return;
+						assistant.Initialize(props, this._moduleReplacements);
+						if (assistant.ShowDialog() != DialogResult.OK)
+						{
+							var cancelResult = this.UpdateDialogData(false);
+							return;
+						}
+						if (this.Confirm(ResourceHelper.GetString("DoYouReallyWantToAcceptChanges.CreateNoBackup")) == false)
+						{
+							var rejectResult = this.UpdateDialogData(false);
+							return;
+						}
+						// The assistant's values replace the detail's values. The editors are then
+						// loaded from props so the following save writes the accepted values back
+						// rather than the old ones.
+						props.CopyValuesFrom(assistant.DetailProperties);
 					}
-					if (this.Confirm(ResourceHelper.GetString("DoYouReallyWantToAcceptChanges.CreateNoBackup")) == false)
-					{
-						var rejectResult = this.UpdateDialogData(false);
-						return;
-					}
-					// The assistant's values replace the detail's values. The editors are then
-					// loaded from props so the following save writes the accepted values back
-					// rather than the old ones.
-					props.CopyValuesFrom(assistant.DetailProperties);
 					var loadResult = this.UpdateDialogData(false);
 					this.RaiseChangeCalculateProperties(new PsiEventArgs(sender, this, ePsiEventArgsDescription.eClick));
 					var saveResult = this.UpdateDialogData(true);
