@@ -198,7 +198,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             this.freeIso1ColorLabel.Enabled = flag2;
             this.freeIso1Label.Enabled = flag2;
             flag2 = this.freeIso2CheckEditor.Checked;
-            this.freeIso2TempEditor.Editable = this.freeIso2CheckEditor.Checked;
+            this.freeIso2TempEditor.Enabled = this.freeIso2CheckEditor.Checked;
             this.freeIso2ColorButton.Enabled = this.freeIso2CheckEditor.Checked;
             this.freeIso2ColorSwatch.Enabled = this.freeIso2CheckEditor.Checked;
             this.freeIso2TempLabel.Enabled = flag2;
