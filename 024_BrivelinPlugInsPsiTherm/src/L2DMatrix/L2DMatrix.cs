@@ -301,7 +301,9 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 				if (psiValueList.Count<4) {
 					InitPsiValueList();		// Init psiValueList with 4 elements
 				}
-			} catch (Exception) {}
+			} catch (Exception) {
+				InitPsiValueList();
+			}
 		}
 
 		public BaseList<L2DRoomData>/*!*/ RoomList { get { return roomList; } set { roomList = value; } }
@@ -331,11 +333,11 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 					double h = 0;
 					foreach (L2DRoomData roomData in roomList) {
 						for (int i=0; i<roomData.HeatFlowList.Count; ++i) {
-							h += roomData.HeatFlowList[i];
+							h += Math.Abs(roomData.HeatFlowList[i]);
 						}
 					}
-					// The test is on the signed total, so flows that cancel to within 1e-8 count
-					// as empty.
+					// The test is on the sum of magnitudes, so only flows that are all within 1e-8
+					// of zero count as empty.
 					if (Math.Abs(h) > 1e-8) {
 						return false;
 					}
