@@ -952,8 +952,8 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 							AppTexts.ValueFormat,
 							delT);
 
-						// The value shown here leaves out the row factor. The full rebuild in
-						// UpdateUiDataInLenFxLTable multiplies by the factor.
+						// The value shown here leaves out the row factor. It is shown again with
+						// the factor of the list entry once that entry is known.
 						double l2d = -l2dRoomData.HeatFlowList[l2dValueDlg.IndJ]
 							* delT;
 						aRow.Cells[4].Value = string.Format(
@@ -981,7 +981,14 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 						aRow.Cells[2].Value = string.Format(
 							AppTexts.ValueFormat,
 							loctListEntry.factor);
+						aRow.Cells[1].Value = string.Format(
+							AppTexts.ValueFormat,
+							-l2dRoomData.HeatFlowList[l2dValueDlg.IndJ] * loctListEntry.factor);
+						aRow.Cells[4].Value = string.Format(
+							AppTexts.ValueFormat,
+							l2d * loctListEntry.factor);
 					}
+					l2dValueDlg.Dispose();
 
 					// make changes visible
 					UpdatePsiValue();
@@ -1053,6 +1060,11 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 						{
 							// Indexes L2dList by the grid row. This relies on grid rows and list
 							// entries being kept in the same order.
+							if (e.RowIndex >= psiData.L2dList.Count)
+							{
+								aRow.Cells[e.ColumnIndex].Value = cpSeparatorFactorExpr;
+								return;
+							}
 							psiData.L2dList[e.RowIndex].factor = d;
 							UpdateUiDataInLenFxLTable(psiValueDialog);
 							UpdatePsiValue();
