@@ -76,7 +76,7 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 					// in order to update current and selected data correctly, value and EditedFormattedValue must be set!
 					checkbCell.Value = bIsOnEarth;
 					checkbCell.EditingCellValueChanged = true;
-					checkbCell.EditingCellFormattedValue = true;
+					checkbCell.EditingCellFormattedValue = bIsOnEarth;
 				} // if (checkbCell != null)
 			} catch (Exception e) {
 				Logging.Log(this, e.StackTrace, LoggingType.Error);
