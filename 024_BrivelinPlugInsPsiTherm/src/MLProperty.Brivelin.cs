@@ -90,6 +90,8 @@ namespace Brivelin.PlugIns.PsiTherm
 		/// </summary>
         private void HandleSelectedTabChanged(object sender, Infragistics.Win.UltraWinTabControl.SelectedTabChangedEventArgs e)
 		{
+			if (mPropertyTabs.SelectedTab != null)
+				mSelectedTabIndex = mPropertyTabs.SelectedTab.Index;
 			int tabIndex = mSelectedTabIndex + 1;
             string s = ResourceHelper.GetString("MLProperty_String1");
             s += ResourceHelper.GetString("MLProperty_String2"); 
