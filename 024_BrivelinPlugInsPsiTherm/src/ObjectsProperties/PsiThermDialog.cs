@@ -246,7 +246,7 @@ namespace Brivelin.PlugIns.PsiTherm.ObjectsProperties
           this.ultraButton_New.Size = new System.Drawing.Size(90, 26);
           this.ultraButton_New.TabIndex = 12;
           this.ultraButton_New.Text = "Übernehmen";
-          this.ultraButton_New.Click += new System.EventHandler(this.ultraButton_Previous_Click);
+          this.ultraButton_New.Click += new System.EventHandler(this.ultraButton_Next_Click);
           // 
           // ultraButton_Previous
           // 
@@ -257,7 +257,7 @@ namespace Brivelin.PlugIns.PsiTherm.ObjectsProperties
           this.ultraButton_Previous.Size = new System.Drawing.Size(90, 26);
           this.ultraButton_Previous.TabIndex = 11;
           this.ultraButton_Previous.Text = "&<< Zurück";
-          this.ultraButton_Previous.Click += new System.EventHandler(this.ultraButton_Next_Click);
+          this.ultraButton_Previous.Click += new System.EventHandler(this.ultraButton_Previous_Click);
           // 
           // ultraButton_OK
           // 
