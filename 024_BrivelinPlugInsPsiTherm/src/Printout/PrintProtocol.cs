@@ -150,9 +150,11 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                         // gray text across the middle band (y 11..21) of the swatch.
                         if (PsiTherm.ag < 1L)
                         {
-                            Font font2 = new Font(TF.L(0x74ac), 6f);
-                            RectangleF layoutRectangle = new RectangleF(1f, 11f, 30f, 10f);
-                            graphics.DrawString(OE.postfix, font2, Brushes.Gray, layoutRectangle);
+                            using (Font font2 = new Font(TF.L(0x74ac), 6f))
+                            {
+                                RectangleF layoutRectangle = new RectangleF(1f, 11f, 30f, 10f);
+                                graphics.DrawString(OE.postfix, font2, Brushes.Gray, layoutRectangle);
+                            }
                         }
 
                         // The test runs on the raw name field and not on the Name property, so the
@@ -161,9 +163,11 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                         // empty name never matches unless the marker is itself empty.
                         if (name.IndexOf(TF.L(0x74b7)) >= 0)
                         {
-                            Font font = new Font(TF.L(0x74ac), 9f);
-                            RectangleF tf2 = new RectangleF(1f, 6f, 30f, 20f);
-                            graphics.DrawString(Nr.ToString(), font, Brushes.Black, tf2);
+                            using (Font font = new Font(TF.L(0x74ac), 9f))
+                            {
+                                RectangleF tf2 = new RectangleF(1f, 6f, 30f, 20f);
+                                graphics.DrawString(Nr.ToString(), font, Brushes.Black, tf2);
+                            }
                         }
 
                         graphics.Dispose();
@@ -175,6 +179,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
 
                 // Reached only when brush is null. The picture is loaded from the manifest
                 // resources of the PsiTherm assembly.
+                materialPictureBox.Dispose();
                 materialPictureBox = new Bitmap(typeof(PsiTherm), TF.L(0x73bc));
             }
             catch (Exception e)
@@ -182,6 +187,10 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                 // The logger receives only the stack trace, so the exception message itself is not
                 // recorded.
                 Logging.Log(null, e.StackTrace, LoggingType.Debug);
+                if (materialPictureBox != null)
+                {
+                    materialPictureBox.Dispose();
+                }
                 materialPictureBox = new Bitmap(typeof(PsiTherm), TF.L(0x73bc));
             }
             return materialPictureBox;
@@ -1476,9 +1485,11 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
 
                         if (PsiTherm.ag < 1L)
                         {
-                            Font font2 = new Font(TF.L(0x74ac), 6f);
-                            RectangleF tf2 = new RectangleF(1f, 11f, 30f, 10f);
-                            graphics.DrawString(OE.postfix, font2, Brushes.Gray, tf2);
+                            using (Font font2 = new Font(TF.L(0x74ac), 6f))
+                            {
+                                RectangleF tf2 = new RectangleF(1f, 11f, 30f, 10f);
+                                graphics.DrawString(OE.postfix, font2, Brushes.Gray, tf2);
+                            }
                         }
 
                         graphics.Dispose();
@@ -1487,11 +1498,16 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                 }
 
                 // Reached only when brush is null.
+                materialPictureBox.Dispose();
                 materialPictureBox = new Bitmap(typeof(PsiTherm), TF.L(0x73bc));
             }
             catch (Exception e)
             {
                 Logging.Log(null, e.StackTrace, LoggingType.Debug);
+                if (materialPictureBox != null)
+                {
+                    materialPictureBox.Dispose();
+                }
                 materialPictureBox = new Bitmap(typeof(PsiTherm), TF.L(0x73bc));
             }
             return materialPictureBox;
