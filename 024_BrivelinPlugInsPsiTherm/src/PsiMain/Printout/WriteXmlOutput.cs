@@ -18,7 +18,7 @@ namespace PsiMain.Printout
     /// <summary>
     /// Builds one XML report of all thermal bridge details in a drawing, plus a binary resource
     /// file with every picture the report refers to. The XML document is created once per instance,
-    /// so each call to TransferToXmlFile adds more PsiDetail elements to the same root.
+    /// and each call to TransferToXmlFile replaces the PsiDetail elements under the same root.
     /// </summary>
     class WriteXmlOutput
     {
@@ -94,6 +94,10 @@ namespace PsiMain.Printout
             {
                 // Reinitialisieren der Bilderliste
                 reportPictures.Clear();
+                while (XmlProtocol.ChildNodes.Count > 1)
+                {
+                    XmlProtocol.RemoveChild(XmlProtocol.LastChild);
+                }
 
                 // Gibt es eine Extension im Dateinamen? Dann diese entfernen
                 string fileName = Path.GetFileName(sFileName);
@@ -176,7 +180,7 @@ namespace PsiMain.Printout
                     // File layout, which a reader must follow in this order: an Int32 count, then
                     // for each picture a BinaryWriter string (name with a length prefix), an Int32
                     // byte length, and the PNG bytes.
-                    using (System.IO.FileStream fs = new System.IO.FileStream(ressourceFile, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.Write))
+                    using (System.IO.FileStream fs = new System.IO.FileStream(ressourceFile, System.IO.FileMode.Create, System.IO.FileAccess.Write))
                     {
 
 
