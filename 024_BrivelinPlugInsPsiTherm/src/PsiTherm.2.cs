@@ -315,7 +315,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				ToolsData toolDrawBoundarySplineExternal = new ToolsData(new Guid(C3D.CS.CH(2338)));
 				toolDrawBoundarySplineExternal.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
 				toolDrawBoundarySplineExternal.ToolName = ResourceHelper.GetString(C3D.CS.CH(2104));
-				toolDrawBoundarySplineExternal.ToolTipText = toolDrawBoundaryPolylineExternal.ToolName;
+				toolDrawBoundarySplineExternal.ToolTipText = toolDrawBoundarySplineExternal.ToolName;
 				toolDrawBoundarySplineExternal.ToolImageIndex = imgIndexDrawSplineInsideToolbar;
 				toolDrawBoundarySplineExternal.ToolClickHandler = new ToolClickEventHandler(MySuperTool_InsertBoundaryNPoint9999);
 				int iIndexBoundarySplineExternal = toolDrawBoundaryExternal.SubOrHowTools.Add(toolDrawBoundarySplineExternal);
@@ -341,7 +341,7 @@ namespace Brivelin.PlugIns.PsiTherm
 				ToolsData toolDrawBoundarySplineFree = new ToolsData(new Guid(C3D.CS.CH(2608)));
 				toolDrawBoundarySplineFree.ToolType = ToolsData.TypeOfTool.HOW_TO_TOOL;
 				toolDrawBoundarySplineFree.ToolName = ResourceHelper.GetString(C3D.CS.CH(2104));
-				toolDrawBoundarySplineFree.ToolTipText = toolDrawBoundaryPolylineFree.ToolName;
+				toolDrawBoundarySplineFree.ToolTipText = toolDrawBoundarySplineFree.ToolName;
 				toolDrawBoundarySplineFree.ToolImageIndex = imgIndexDrawSplineInsideToolbar;
 				toolDrawBoundarySplineFree.ToolClickHandler = new ToolClickEventHandler(button_FreeboundaryPolygon_pressed2);
 				int iIndexBoundarySplineFree = toolDrawBoundaryFree.SubOrHowTools.Add(toolDrawBoundarySplineFree);
