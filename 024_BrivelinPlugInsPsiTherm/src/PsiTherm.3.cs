@@ -489,7 +489,7 @@ namespace Brivelin.PlugIns.PsiTherm
     {
       try
       {
-        new EditMaterialDatabaseDialog().ShowDialog(CyApplication.MDIWindow);
+        using(EditMaterialDatabaseDialog dialog = new EditMaterialDatabaseDialog()) dialog.ShowDialog(CyApplication.MDIWindow);
       }
       catch(Exception ex)
       {
@@ -548,7 +548,7 @@ namespace Brivelin.PlugIns.PsiTherm
 
     internal static void L(PsiDetailProperties props)
     {
-      PosNumDescriptionDialog dialog = new PosNumDescriptionDialog(props.GenePosNum, props.GenePosName1);
+      using(PosNumDescriptionDialog dialog = new PosNumDescriptionDialog(props.GenePosNum, props.GenePosName1))
       if(dialog.ShowDialog() == DialogResult.OK)
       {
         props.GenePosNum = dialog.PositionNumber;
