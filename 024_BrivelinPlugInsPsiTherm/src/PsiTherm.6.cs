@@ -323,7 +323,7 @@ namespace Brivelin.PlugIns.PsiTherm
 			catch(Exception e) { Logging.Log(null,e.StackTrace,LoggingType.Error);}	
 		}
 		/// <summary>
-		/// Exceptions here are swallowed without logging, unlike most other handlers.
+		/// Exceptions here are logged and not rethrown, like most other handlers.
 		/// </summary>
 		private static void button_drawMaterialLegend(IView activeView,System.Guid toolId)
 		{
@@ -347,7 +347,7 @@ namespace Brivelin.PlugIns.PsiTherm
 					}
 				}
 			}
-			catch { }	
+			catch(Exception e) { Logging.Log(null,e.StackTrace,LoggingType.Error);}	
 		}
      
 		private static void button_drawBoundaryLegend(IView activeView,System.Guid toolId)
