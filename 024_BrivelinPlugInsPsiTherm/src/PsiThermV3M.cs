@@ -468,7 +468,7 @@ namespace Brivelin.PlugIns.PsiTherm
             {
                 PsiDetailElement MyActivePsiDetail = bh.GetElement();
 
-                ePsiThermModus MyModus = MyActivePsiDetail.PsiProps.Modus;
+                ePsiThermModus MyModus = (MyActivePsiDetail != null) ? MyActivePsiDetail.PsiProps.Modus : default(ePsiThermModus);
 
 
                 if (e != null)
@@ -499,7 +499,7 @@ namespace Brivelin.PlugIns.PsiTherm
                                 sName = sName.Trim();
 
                                 //Neue Module-Datei
-                                if (MyActivePsiDetail.PsiProps.Modus == ePsiThermModus.psiTherm_Module)
+                                if (MyActivePsiDetail != null && MyActivePsiDetail.PsiProps.Modus == ePsiThermModus.psiTherm_Module)
                                 {
 
                                     // In module mode the first module element takes its name and
@@ -596,8 +596,10 @@ namespace Brivelin.PlugIns.PsiTherm
                         // The dialog result is not used, so the insert always goes ahead.
                         if (IsPsiThermSymbol == true && ShowMessagePsiThemSymbol.dontShow == false)
                         {
-                            ShowMessagePsiThemSymbol MyShowMessagePsiThemSymbol = new ShowMessagePsiThemSymbol();
-                            DialogResult MyResult = MyShowMessagePsiThemSymbol.ShowDialog();
+                            using (ShowMessagePsiThemSymbol MyShowMessagePsiThemSymbol = new ShowMessagePsiThemSymbol())
+                            {
+                                DialogResult MyResult = MyShowMessagePsiThemSymbol.ShowDialog();
+                            }
                         }
                     }
                 }
