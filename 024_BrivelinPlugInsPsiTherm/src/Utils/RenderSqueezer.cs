@@ -607,7 +607,7 @@ namespace Brivelin.PlugIns.PsiTherm.Utils
         /// </summary>
         public Image RenderImage()
         {
-            Rectangle clientRect = viewMap.ViewForm.ClientRectangle;
+            Rectangle clientRect = viewMap != null ? viewMap.ViewForm.ClientRectangle : drawRectangle;
             // The bitmap has the size of the form's client area. The caller owns the image and
             // must dispose it.
             Image image = new Bitmap(clientRect.Width, clientRect.Height);
@@ -628,7 +628,7 @@ namespace Brivelin.PlugIns.PsiTherm.Utils
         /// </summary>
         public Image RenderThumbnail(int width, int height)
         {
-            Rectangle clientRect = viewMap.ViewForm.ClientRectangle;
+            Rectangle clientRect = viewMap != null ? viewMap.ViewForm.ClientRectangle : drawRectangle;
 
             // The full-size image is only an intermediate step and is disposed once the thumbnail
             // exists.
