@@ -72,8 +72,8 @@ namespace Brivelin.PlugIns.PsiTherm.V2D
                 this.uValueProps = source.uValueProps.Clone() as UValueSectionProperties;
             }
 
-            this.startPoint = (Vector3)source.startPoint.Clone();
-            this.endPoint = (Vector3)source.endPoint.Clone();
+            this.startPoint = source.startPoint != null ? (Vector3)source.startPoint.Clone() : null;
+            this.endPoint = source.endPoint != null ? (Vector3)source.endPoint.Clone() : null;
         }
         /// ------------------------------------------------------------------------
         /// <summary>
