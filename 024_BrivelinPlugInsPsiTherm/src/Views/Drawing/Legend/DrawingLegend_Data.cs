@@ -167,7 +167,7 @@ namespace Brivelin.PlugIns.PsiTherm.Views.Drawing.Legend
 
         public BaseObjectCollList RoomColorList { get => _roomColorList; set => _roomColorList = value; }
 
-        public BaseObjectCollList ElementCopyList { get => _elementList; set => _elementList = value; }
+        public BaseObjectCollList ElementCopyList { get => _elementList_Copy; set => _elementList_Copy = value; }
 
         public BaseObjectCollList BoundCopyList { get => _boundList_Copy; set => _boundList_Copy = value; }
 
