@@ -102,9 +102,9 @@ namespace A
 			{
 				Vector3 tmp = new Vector3(value, position.y, position.z);
 				
-				// This compares the new point with the current position, not the target, so
-				// changes under 0.001 are dropped.
-				if (tmp.GetDistanceTo(position) < 0.001) return;
+				// Rejects points within 0.001 of the target so the view direction never
+				// collapses to zero length.
+				if (tmp.GetDistanceTo(target) < 0.001) return;
 								
 				position.x = value;
 			}
@@ -125,7 +125,7 @@ namespace A
 			{
 				Vector3 tmp = new Vector3(position.x, value, position.z);
 				
-				if (tmp.GetDistanceTo(position) < 0.001) return;
+				if (tmp.GetDistanceTo(target) < 0.001) return;
 				position.y = value;
 			}
 		}
@@ -145,7 +145,7 @@ namespace A
 			{
 				Vector3 tmp = new Vector3(position.x, position.y, value);
 				
-				if (tmp.GetDistanceTo(position) < 0.001) return;
+				if (tmp.GetDistanceTo(target) < 0.001) return;
 				
 				position.z = value;
 			}
