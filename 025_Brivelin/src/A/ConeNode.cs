@@ -180,10 +180,10 @@ namespace A
 					AddVertex(0, 0, Z2, -Y1, -X1, 0, 0, Z2);
 					AddVertex(X1 * (radius + radiusStep), Y1 * (radius + radiusStep), Z2, -Y1, -X1, 0, radius + radiusStep, Z2);
 					AddFace();
-					AddVertex(X2 * (radius + radiusStep), Y2 * (radius + radiusStep), Z2, -Y2, -X2, 0, radius + radiusStep, Z2);
-					AddVertex(0, 0, Z2, -Y2, -X2, 0, 0, Z2);
-					AddVertex(0, 0, Z1, -Y2, -X2, 0, 0, Z1);
-					AddVertex(X2 * radius, Y2 * radius, Z1, -Y2, -X2, 0, radius, Z1);
+					AddVertex(X2 * (radius + radiusStep), Y2 * (radius + radiusStep), Z2, Y2, -X2, 0, radius + radiusStep, Z2);
+					AddVertex(0, 0, Z2, Y2, -X2, 0, 0, Z2);
+					AddVertex(0, 0, Z1, Y2, -X2, 0, 0, Z1);
+					AddVertex(X2 * radius, Y2 * radius, Z1, Y2, -X2, 0, radius, Z1);
 					AddFace();
 				}
 				
@@ -226,9 +226,9 @@ namespace A
 					double Y1 = Math.Cos(j * angleStep);
 					double X2 = Math.Sin((j + 1) * angleStep);
 					double Y2 = Math.Cos((j + 1) * angleStep);
-					// Unlike the side and top, this seam test has no tolerance, so the seam snap
-					// only applies when the sweep is exactly 2π.
-					if(j == slices - 1 && sweepAngle >= 2 * Math.PI)
+					// Like the side and top, this seam test uses a small tolerance, so the seam
+					// snap applies when the sweep is within it of 2π.
+					if(j == slices - 1 && sweepAngle >= 2 * Math.PI - 0.00001)
 					{
 						X2 = Math.Sin(0);
 						Y2 = Math.Cos(0);
