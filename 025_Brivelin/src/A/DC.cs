@@ -742,10 +742,9 @@ namespace A
 
 				// now interpolate across them based on the screen pos and get ray
 				ray.direction.CopyValuesFrom( viewDir );
-				ray.direction.Invert();
 				ray.origin.CopyValuesFrom( theCamera.Position );
 				// Orthographic rays are all parallel. Only the origin moves across the view plane,
-				// and the direction is the negated view direction.
+				// and the direction is the view direction.
 				ray.origin -= rightDir * (x*perPixelX - 1.0);
 				// Screen y grows downward, so it is flipped with height - y - 1 before mapping.
 				ray.origin -= upDir * ((double)(f_height - y - 1)*perPixelY - 1.0);
@@ -1316,9 +1315,9 @@ namespace A
 					Vector3 orig = new Vector3( result.PointHit );
 					if( b1 ) // edge1
 					{
-						// Each edge projects the current PointHit. An earlier edge that already
-						// snapped has moved that point, so later edges project from it.
-						Vector3 e1 = Line3.PerpendicularPoint( _p1, _p2, result.PointHit );
+						// Each edge projects the face hit saved in orig, so an earlier edge that
+						// already snapped does not change the point later edges project from.
+						Vector3 e1 = Line3.PerpendicularPoint( _p1, _p2, orig );
 						Vector2 e1_dev = WCtoDC( e1 );
 						double d = Math.Sqrt( (e1_dev.x-x)*(e1_dev.x-x) + (e1_dev.y-y)*(e1_dev.y-y) );
 						if( d < pickRadius )
@@ -1333,7 +1332,7 @@ namespace A
 
 					if( b2 ) // edge2
 					{
-						Vector3 e2 = Line3.PerpendicularPoint( _p2, _p3, result.PointHit );
+						Vector3 e2 = Line3.PerpendicularPoint( _p2, _p3, orig );
 						Vector2 e2_dev = WCtoDC( e2 );
 						double d = Math.Sqrt( (e2_dev.x-x)*(e2_dev.x-x) + (e2_dev.y-y)*(e2_dev.y-y) );
 						if( d < pickRadius )
@@ -1348,7 +1347,7 @@ namespace A
 
 					if( b3 ) // edge3
 					{
-						Vector3 e3 = Line3.PerpendicularPoint( _p3, _p1, result.PointHit );
+						Vector3 e3 = Line3.PerpendicularPoint( _p3, _p1, orig );
 						Vector2 e3_dev = WCtoDC( e3 );
 						double d = Math.Sqrt( (e3_dev.x-x)*(e3_dev.x-x) + (e3_dev.y-y)*(e3_dev.y-y) );
 						if( d < pickRadius )
