@@ -141,6 +141,7 @@ namespace A
             abortRender = false;
             // Created before any worker starts, because GetNextTile locks it on the worker
             // threads.
+            if(tileMutex != null) tileMutex.Close();
             tileMutex = new Mutex(false);
             RenderWorker[] threads = new RenderWorker[numthreads];
             Thread[] ts = new Thread[numthreads];
@@ -204,7 +205,7 @@ namespace A
             Render(theScene, theCamera);
             // Target must be read before the resize back, because it builds the bitmap from the
             // current Width and Height.
-            Bitmap image = Target;
+            Bitmap image = new Bitmap(Target);
             Resize(width, height);
             return image;
         }
@@ -1336,7 +1337,7 @@ namespace A
             /// <summary>returns true if medium is already in stack</summary>
             public bool Contains(int id)
             {
-                for(int i = 0; i < top; i++) { if(ids[i] == id) return true; }
+                for(int i = 0; i <= top; i++) { if(ids[i] == id) return true; }
                 return false;
             }
 
