@@ -83,9 +83,9 @@ namespace A
 			// call base method
 			base.CopyFrom(sourceNode, cloneMaterials, cloneTextures);
 
-			// Reads the source's Enabled getter, so a hidden but enabled source is copied as
-			// disabled.
-			enabled = ((ILightNode)sourceNode).Enabled;
+			// Reads the stored flag of a LightNode source, so a hidden but enabled source stays
+			// enabled.
+			enabled = (sourceNode is LightNode) ? ((LightNode)sourceNode).enabled : ((ILightNode)sourceNode).Enabled;
 			intensity = ((ILightNode)sourceNode).Intensity;
 			ambientIntensity = ((ILightNode)sourceNode).AmbientIntensity;
 			// Cloned so the two nodes do not share vector instances.
