@@ -31,7 +31,8 @@ namespace A
       {
         // Assigning the same node again is a no-op, so the held node is not disposed and then
         // reused.
-        if( referencedNode == value )
+        if( referencedNode == value || ( value is ISceneNodeReference &&
+            referencedNode == ((ISceneNodeReference)value).ReferencedNode ) )
           return;
 
         // The previous target is detached before disposal so the field never points at a node
