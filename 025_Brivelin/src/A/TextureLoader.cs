@@ -136,18 +136,20 @@ namespace A
 					// The timeout is in milliseconds, so a request waits up to 2 seconds for a
 					// response.
 					request.Timeout = 2000;
-					WebResponse response = request.GetResponse();
-					myStream = new MemoryStream();
-					Stream tmp = response.GetResponseStream();
-					byte[] buffer = new byte[4096];
-					int bytesRead = 0;
-					do 
+					using (WebResponse response = request.GetResponse())
+					using (Stream tmp = response.GetResponseStream())
 					{
-						// A read of zero bytes writes nothing and ends the loop, so an empty
-						// response leaves an empty memory stream.
-						bytesRead = tmp.Read(buffer, 0, 4096);
-						myStream.Write(buffer, 0, bytesRead);
-					} while (bytesRead > 0);
+						myStream = new MemoryStream();
+						byte[] buffer = new byte[4096];
+						int bytesRead = 0;
+						do 
+						{
+							// A read of zero bytes writes nothing and ends the loop, so an empty
+							// response leaves an empty memory stream.
+							bytesRead = tmp.Read(buffer, 0, 4096);
+							myStream.Write(buffer, 0, bytesRead);
+						} while (bytesRead > 0);
+					}
 					// The position is reset to the start so the bitmap decoder reads from the
 					// first byte rather than the end.
 					long tmpS = myStream.Seek(0, SeekOrigin.Begin);
@@ -209,8 +211,7 @@ namespace A
 				// we can't dispose the stream, since .NET says that we has to
 				// hold the stream as long as we access the textures bitmap
 
-				Bitmap bmp = new Bitmap(inStream);
-
+				using (Bitmap bmp = new Bitmap(inStream))
 				if(success)
 				{
 					// loading the texture
@@ -223,6 +224,10 @@ namespace A
 					}
 					bool created = retVal.CreateFromImage(bmp);
 					bmp.Dispose();
+					if (!created)
+					{
+						success = false;
+					}
 				}
 
 
