@@ -155,12 +155,13 @@ namespace A
 			}
 
 			bool retVal = true;
+			Bitmap tBmp = null;
 
 			// save the texture canvas bitmap to the stream
 			try
 			{
 				// create a index bitmap and safe it
-				Bitmap tBmp = tex.CreateBitmap();
+				tBmp = tex.CreateBitmap();
 	
 				// A null bitmap from the texture counts as a failed write with nothing written to
 				// the stream.
@@ -201,8 +202,12 @@ namespace A
 			}
 			catch
 			{
-				// Exceptions from bitmap creation or saving turn into a false result, and the
-				// bitmap is not disposed on this path.
+				// Exceptions from bitmap creation or saving turn into a false result, and any
+				// created bitmap is disposed on this path.
+				if (tBmp != null)
+				{
+					tBmp.Dispose();
+				}
 				retVal = false;
 			}
 
