@@ -276,6 +276,7 @@ namespace A
             if (status[0] == 0)
             {
                 LogProgramInfo(program, "FurHilk");
+                Gl.glDeleteProgram(program);
                 return -1;
             }
             return program;
