@@ -515,6 +515,7 @@ namespace A
 								// The ghost copy is drawn at half the material alpha.
 								this.P(program, LN.L(20039), alpha * 0.5d);
 								Gl.glDrawArrays(Gl.GL_TRIANGLES, 0, displayList.FaceCount * 3);
+								this.P(program, LN.L(20039), alpha);
 							}
 							Gl.glPopMatrix();
 						}
