@@ -629,6 +629,7 @@ namespace A
 					// repeats through client arrays or immediate mode.
 					this.ib.CanDoVertexBufferObjects = false;
 					this.P(L);
+					return;
 				}
 			}
 			this.io = L.Vertices.Vertices;
@@ -653,6 +654,7 @@ namespace A
 					// falls back to glBegin/glEnd per vertex.
 					this.ie = false;
 					this.P(L);
+					return;
 				}
 			}
 			if (!this.ie)
