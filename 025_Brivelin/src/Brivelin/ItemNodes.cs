@@ -226,10 +226,10 @@ namespace Brivelin
 				l = x / 2.0;
 				m = y / 2.0;
 				// 地板
-				fModel.AddVertex(l, -m, -m, 0.0, 0.0, -1.0, 1.0, 1.0);
-				fModel.AddVertex(l, m, -m, 0.0, 0.0, -1.0, 0.0, 1.0);
-				fModel.AddVertex(-l, m, -m, 0.0, 0.0, -1.0, 0.0, 0.0);
-				fModel.AddVertex(-l, -m, -m, 0.0, 0.0, -1.0, 1.0, 0.0);
+				fModel.AddVertex(l, -m, -m, 0.0, 0.0, 1.0, 1.0, 1.0);
+				fModel.AddVertex(l, m, -m, 0.0, 0.0, 1.0, 0.0, 1.0);
+				fModel.AddVertex(-l, m, -m, 0.0, 0.0, 1.0, 0.0, 0.0);
+				fModel.AddVertex(-l, -m, -m, 0.0, 0.0, 1.0, 1.0, 0.0);
 				fModel.AddFace();
 				// 水平墙
 				fModel.AddVertex(l, m, m, 0.0, -1.0, 0.0, 0.0, 0.0);
