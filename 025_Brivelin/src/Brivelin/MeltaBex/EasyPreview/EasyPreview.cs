@@ -204,6 +204,7 @@ namespace Brivelin.MeltaBex.EasyPreview
 			}
 			catch
 			{
+				throw;
 			}
 			finally
 			{
