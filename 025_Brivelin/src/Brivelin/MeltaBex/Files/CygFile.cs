@@ -1670,6 +1670,7 @@ namespace Brivelin.MeltaBex.Files
 						if (mat.NormalMap != null)
 							nrmID = mat.NormalMap.GUID;
                         stringID = mat.NameGUID;
+                        theChunk.Close();
                         return mat;
                     }
 				}
@@ -1836,7 +1837,7 @@ namespace Brivelin.MeltaBex.Files
 				// Attempt to find the appropriate category for the file...
 				try
 				{
-					string path = null;
+					string path = tex.Name;
 					if (PathListItem.IsRelativePath(tex.Name) == true)
 					{
                         if (fileTypeCategory == FileTypeCategoryType.Textures)
@@ -1849,7 +1850,7 @@ namespace Brivelin.MeltaBex.Files
 
 
 					// See if the file exists...
-					bool bExists = path != null;
+					bool bExists = path != null && File.Exists(path);
 
 					switch (includeTextures)
 					{
@@ -1908,10 +1909,10 @@ namespace Brivelin.MeltaBex.Files
 
 
                 // Write the pixel separators...
+                bw.Write((byte) pixfmt[0]);
                 bw.Write((byte) pixfmt[1]);
                 bw.Write((byte) pixfmt[2]);
-                bw.Write((byte) pixfmt[3]);
-                bw.Write((byte) 32);
+                bw.Write((byte) (pixfmt.Length > 3 ? pixfmt[3] : 32));
 
 				// Write the texture data if it is to be embedded...
 				if (bStream)
@@ -1971,6 +1972,7 @@ namespace Brivelin.MeltaBex.Files
 					if (tex != null)
 					{
 						texID = tex.GUID;
+						theChunk.Close();
 						return tex;
 					}
 				}
@@ -1990,7 +1992,7 @@ namespace Brivelin.MeltaBex.Files
 
 
                 // Read the pixel separators...
-                string sCode = "RGBA";
+                string sCode = "";
                 for (int i = 0; i < 4; ++i)
                 {
                     char separator = (char) br.ReadByte();
