@@ -113,7 +113,7 @@ namespace Brivelin.MeltaBex.Files
             // Empty or null legacy strings add no entry, so the getter later returns string.Empty
             // for that language.
             if (!string.IsNullOrEmpty(val))
-               productDict.Add(this.cultureLCID, val);
+               productDict.Add(Dictionary.CurrentCultureLCID, val);
             val = info.GetString("productLink");
             if (!string.IsNullOrEmpty(val))
                productLinkDict.Add(Dictionary.CurrentCultureLCID, val);
