@@ -90,7 +90,8 @@ namespace Brivelin.MeltaBex.Files
 					// Timeout is in milliseconds: 2000 means the request fails after two seconds,
 					// which the catch below turns into a null result.
 					WR.Timeout = 2000;
-					System.Net.WebResponse WRES = WR.GetResponse();
+					using (System.Net.WebResponse WRES = WR.GetResponse())
+					{
 					DS = new MemoryStream();
 					Stream src = WRES.GetResponseStream();
 					byte[] buf = new byte[4096];
@@ -103,6 +104,8 @@ namespace Brivelin.MeltaBex.Files
 						DS.Write(buf, 0, r);
 						if (r <= 0)
 							break;
+					}
+					src.Close();
 					}
 					// The memory stream is rewound so the stream loader starts parsing at the
 					// first byte.
@@ -545,10 +548,14 @@ namespace Brivelin.MeltaBex.Files
 				}
 
 				int root_count_tmp = 0;
+				int root_idx = 0;
 				for (int i = 0; i < (int)CO.GeometryDroleCount; i++)
 				{
 					if (CO.Geometries[i].SceneNode.Parent == null)
+					{
 						root_count_tmp++;
+						root_idx = i;
+					}
 				}
 
 				// Every geometry having a parent means the parent links form a cycle, so no root
@@ -557,35 +564,34 @@ namespace Brivelin.MeltaBex.Files
 					throw new Exception(ResourceHelper.GetString(StaticKeys.GI_LD_CYG_ERR));
 
 				// With a single root the scene is returned without a wrapping group node.
-				// Placement defaults are applied to slot 0, which is the first geometry read and
-				// not necessarily that root.
+				// Placement defaults are applied to that root.
 				if (root_count_tmp == 1)
 				{
-					CO.Geometries[0].SceneNode.DefaultZ = CO.DefaultZ;
+					CO.Geometries[root_idx].SceneNode.DefaultZ = CO.DefaultZ;
 					// The drop mode flags are tested in a fixed priority order, so when several
 					// are set Fixed wins over Floor, Floor over Ceiling, Ceiling over NoDrop; with
 					// none set the node keeps its own default.
 					if ((CO.DefaultDropMode & StaticKeys.SNDM.Fixed) == StaticKeys.SNDM.Fixed)
-						CO.Geometries[0].SceneNode.DropMode = DropMode.Fixed;
+						CO.Geometries[root_idx].SceneNode.DropMode = DropMode.Fixed;
 					else if ((CO.DefaultDropMode & StaticKeys.SNDM.OnFloor) == StaticKeys.SNDM.OnFloor)
-						CO.Geometries[0].SceneNode.DropMode = DropMode.Floor;
+						CO.Geometries[root_idx].SceneNode.DropMode = DropMode.Floor;
 					else if ((CO.DefaultDropMode & StaticKeys.SNDM.OnCeiling) == StaticKeys.SNDM.OnCeiling)
-						CO.Geometries[0].SceneNode.DropMode = DropMode.Ceiling;
+						CO.Geometries[root_idx].SceneNode.DropMode = DropMode.Ceiling;
 					else if ((CO.DefaultDropMode & StaticKeys.SNDM.NoDrop) == StaticKeys.SNDM.NoDrop)
-						CO.Geometries[0].SceneNode.DropMode = DropMode.None;
+						CO.Geometries[root_idx].SceneNode.DropMode = DropMode.None;
 
 					if (CO.NonVisualChunks != null)
 					{
 						foreach (FileChunk fc in CO.NonVisualChunks)
 						{
-							CO.Geometries[0].SceneNode.NonVisualChunks.Add((FileChunk)fc.Clone());
+							CO.Geometries[root_idx].SceneNode.NonVisualChunks.Add((FileChunk)fc.Clone());
 						}
 					}
 
 					if (LoadFromFile)
 						stream.Close();
 
-					Data.Scene = CO.Geometries[0].SceneNode;
+					Data.Scene = CO.Geometries[root_idx].SceneNode;
 					return Data.Scene;
 				}
 
