@@ -208,9 +208,9 @@ namespace Brivelin.MeltaBex.Geometry
     // inherited from System.Object
     public override int GetHashCode()
     {
-      return x.GetHashCode() ^ y.GetHashCode() ^ z.GetHashCode() ^
-        u.GetHashCode() ^ v.GetHashCode() ^
-        nx.GetHashCode() ^ ny.GetHashCode() ^ nz.GetHashCode();
+      // Equals uses a tolerance, so vertices that compare equal may differ in every field;
+      // only a constant hash code stays consistent with it.
+      return 0;
     }
 
     public override bool Equals( object obj )
