@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using Tao.OpenGl;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath.Geo3D;
@@ -22,7 +23,7 @@ namespace Brivelin.MeltaBex.Geometry
         /// with a pointer to that vertex's data.
         /// </summary>
         public delegate void myTessCombineCallback([In]IntPtr coords, [In]IntPtr vertex_data,
-            [In]IntPtr weight, [Out]IntPtr[] outData);
+            [In]IntPtr weight, [Out, MarshalAs(UnmanagedType.LPArray, SizeConst = 1)]IntPtr[] outData);
         /// <summary>
         /// Kept in a static field so the delegate stays reachable while native code still holds its
         /// function pointer.
@@ -42,6 +43,9 @@ namespace Brivelin.MeltaBex.Geometry
         //
         [DllImport("glu32.dll", EntryPoint = "gluTessCallback")]
         private static extern void TessCallback([In] Glu.GLUtesselator tess, int which, [In] myTessVertexCallback fn);
+        //
+        [DllImport("glu32.dll", EntryPoint = "gluTessVertex")]
+        private static extern void TessVertex([In] Glu.GLUtesselator tess, [In] double[] location, [In] IntPtr data);
 
 		/// <summary>
 		/// The actual arrays defining the vertices of the 'Vertices' array
@@ -59,6 +63,8 @@ namespace Brivelin.MeltaBex.Geometry
         private VertexArray _tessedVertices = new VertexArray();
         //
         private int _tesselationMode = 0;
+        private int _tessError = 0;
+        private List<IntPtr> _nativeVertices = new List<IntPtr>();
 		/// <summary>
 		/// See the create method for a usage.
 		/// </summary>
@@ -118,6 +124,8 @@ namespace Brivelin.MeltaBex.Geometry
             Glu.gluTessCallback(tesselator, Glu.GLU_TESS_END, endCallback);
             Glu.gluTessCallback(tesselator, Glu.GLU_TESS_ERROR, errorCallback);
             //
+            try
+            {
             Glu.gluTessBeginPolygon(tesselator, IntPtr.Zero);
 			// Every contour goes into the same polygon, so inner contours can cut holes under the
 			// tessellator's winding rule.
@@ -153,7 +161,7 @@ namespace Brivelin.MeltaBex.Geometry
                         v[6] = infoVert.u;
                         v[7] = infoVert.v;
                         //
-                        Glu.gluTessVertex(tesselator, v, v);
+                        TessVertex(tesselator, v, ToNative(v));
 					}
 				}
                 //
@@ -161,8 +169,16 @@ namespace Brivelin.MeltaBex.Geometry
 			}
             //
             Glu.gluTessEndPolygon(tesselator);
-            //
-            Glu.gluDeleteTess(tesselator);
+            }
+            finally
+            {
+                Glu.gluDeleteTess(tesselator);
+                foreach (IntPtr p in _nativeVertices)
+                    Marshal.FreeHGlobal(p);
+                _nativeVertices.Clear();
+            }
+            if (_tessError != 0)
+                throw new InvalidOperationException(Glu.gluErrorString(_tessError));
 		}
         //
         private void OnTessBegin(int triMode)
@@ -176,9 +192,9 @@ namespace Brivelin.MeltaBex.Geometry
         // 
         unsafe private void OnTessCombine(IntPtr coords, IntPtr vertex_data, IntPtr weight, IntPtr[] outData)
         {
-            // vertex_data, coords and weight point to native memory laid out as in LTesselate;
-            // weights are read as floats.
-            double* vData = (double*)vertex_data;
+            // coords points to three doubles, vertex_data to four pointers to vertices laid out as
+            // in LTesselate; weights are read as floats.
+            IntPtr* vData = (IntPtr*)vertex_data;
             double* vPtr = (double*)coords;
             float* weightPtr = (float*)weight;
             //
@@ -189,9 +205,9 @@ namespace Brivelin.MeltaBex.Geometry
             neoVertex[2] = vPtr[2];
             //
             //
-            neoVertex[3] = *weightPtr * vData[3] + weightPtr[1] * vData[3] + weightPtr[2] * vData[3] + weightPtr[3] * vData[3];
-            neoVertex[4] = *weightPtr * vData[4] + weightPtr[1] * vData[4] + weightPtr[2] * vData[4] + weightPtr[3] * vData[4];
-            neoVertex[5] = *weightPtr * vData[5] + weightPtr[1] * vData[5] + weightPtr[2] * vData[5] + weightPtr[3] * vData[5];
+            neoVertex[3] = Blend(vData, weightPtr, 3);
+            neoVertex[4] = Blend(vData, weightPtr, 4);
+            neoVertex[5] = Blend(vData, weightPtr, 5);
             // The blended normal is scaled back to unit length; a zero-length result is left as is
             // to avoid dividing by zero.
             double len = Math.Sqrt(neoVertex[3] * neoVertex[3] + neoVertex[4] * neoVertex[4] + neoVertex[5] * neoVertex[5]);
@@ -202,12 +218,28 @@ namespace Brivelin.MeltaBex.Geometry
                 neoVertex[5] /= len;
             }
             //
-            neoVertex[6] = *weightPtr * vData[6] + weightPtr[1] * vData[6] + weightPtr[2] * vData[6] + weightPtr[3] * vData[6];
-            neoVertex[7] = *weightPtr * vData[7] + weightPtr[1] * vData[7] + weightPtr[2] * vData[7] + weightPtr[3] * vData[7];
-            fixed (double* ptr = neoVertex)
+            neoVertex[6] = Blend(vData, weightPtr, 6);
+            neoVertex[7] = Blend(vData, weightPtr, 7);
+            outData[0] = ToNative(neoVertex);
+        }
+        //
+        unsafe private static double Blend(IntPtr* data, float* weight, int index)
+        {
+            double sum = 0;
+            for (int i = 0; i < 4; i++)
             {
-                outData[0] = new IntPtr(ptr);
+                if (data[i] != IntPtr.Zero)
+                    sum += weight[i] * ((double*)data[i])[index];
             }
+            return sum;
+        }
+        //
+        private IntPtr ToNative(double[] v)
+        {
+            IntPtr p = Marshal.AllocHGlobal(v.Length * sizeof(double));
+            _nativeVertices.Add(p);
+            Marshal.Copy(v, 0, p, v.Length);
+            return p;
         }
         // Should be fast as it is called many times.
         unsafe private void OnTessVertex(IntPtr vertex_data)
@@ -299,12 +331,13 @@ namespace Brivelin.MeltaBex.Geometry
                 }
             }
         }
-        // Throw an exception on error...
+        // Record the error; LTesselate throws once GLU has returned...
         private void OnTessError(int err)
         {
             // Errors reported by GLU end the tessellation with an exception carrying GLU's
             // message.
-            throw new InvalidOperationException(Glu.gluErrorString(err));
+            if (_tessError == 0)
+                _tessError = err;
         }
     }
 }
