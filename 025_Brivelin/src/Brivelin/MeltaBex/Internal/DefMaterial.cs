@@ -767,9 +767,9 @@ namespace Brivelin.MeltaBex.Internal
         /// <remarks>This method compares GUIDs for textures and assumes the textures have the same GUIDs if they both exist.</remarks>
         public virtual bool IsEqualTo(IMaterial mat)
         {
-            // Despite the summary above, this overload does compare names, because ignoreName is
-            // false.
-            return this.IsEqualTo(mat, false);
+            // As the summary above states, this overload does not compare names, because ignoreName
+            // is true.
+            return this.IsEqualTo(mat, true);
         }
 
         /// <summary>
