@@ -335,9 +335,8 @@ namespace Brivelin.MeltaBex.Internal
                 uint[] colorPalette = new uint[paletteCount];
                 for (int i = 0; i < paletteCount; i++)
                 {
-                    // Palette alpha is kept as it is, not inverted, even though the other alpha
-                    // paths invert it.
-                    colorPalette[i] = (uint)palette[i].ToArgb();
+                    // Palette alpha is inverted, as in the other alpha paths.
+                    colorPalette[i] = (uint)(0xFF000000 ^ palette[i].ToArgb());
                 }
                 System.Drawing.Imaging.BitmapData imageData = image.LockBits(new Rectangle(0, 0, imageWidth, imageHeight), System.Drawing.Imaging.ImageLockMode.ReadWrite, System.Drawing.Imaging.PixelFormat.Format8bppIndexed);
                 unsafe
@@ -387,10 +386,9 @@ namespace Brivelin.MeltaBex.Internal
                 {
                     for (int c = 0; c < imageWidth; c++)
                     {
-                        // Values are copied without inversion, so an opaque source pixel (alpha
-                        // 0xFF) is stored with alpha 0xFF, which this texture reads as fully
-                        // transparent.
-                        pixels[i] = (uint)image.GetPixel(c, r).ToArgb();
+                        // Alpha is inverted, so an opaque source pixel (alpha 0xFF) is stored
+                        // with alpha 0, which this texture reads as opaque.
+                        pixels[i] = (uint)(0xFF000000 ^ image.GetPixel(c, r).ToArgb());
                         i++;
                     }
                 }
