@@ -130,6 +130,8 @@ namespace Brivelin.MeltaBex.OpenGL
 			bool bOnTop = false;
 			float linewidth = 1.0f;
 			System.Drawing.Color currcol = System.Drawing.Color.FromArgb(255, 255, 255, 255);
+			bool bColorSet = false;
+			bool bSelected = false;
 			Gl.glBegin(Gl.GL_LINES);
 			IColoredLine3Enumerator line = objects.Lines3D.GetEnumerator();
 			while(line.MoveNext()) {
@@ -137,9 +139,10 @@ namespace Brivelin.MeltaBex.OpenGL
 				// A selected line always breaks the current batch, because selection uses a fixed
 				// width of 3. Width and stay-on-top can only change between glBegin and glEnd
 				// blocks.
-				if((bOnTop != actLine.StayOnTop) || (Math.Abs(actLine.Width - linewidth)>0.00001f) || actLine.Selected) {
+				if((bOnTop != actLine.StayOnTop) || (Math.Abs(actLine.Width - linewidth)>0.00001f) || actLine.Selected || bSelected) {
 					Gl.glEnd();										// flush current state if ontop value changes
 					bOnTop = actLine.StayOnTop;
+					bSelected = actLine.Selected;
 					linewidth = actLine.Width;
 					if(bOnTop) 
 						Gl.glDisable(Gl.GL_DEPTH_TEST);				// no depth test for lines which should 'stay on top'
@@ -157,10 +160,11 @@ namespace Brivelin.MeltaBex.OpenGL
 				else actLine.Color.CopyValuesTo(out tmpcol);				// check if having same color as preceeding
 				// Colour is also uniform per batch, so a colour change closes the pending GL_LINES
 				// block first.
-				if(tmpcol != currcol) {										// if not, flush pending gl_lines, set new
+				if(tmpcol != currcol || !bColorSet) {										// if not, flush pending gl_lines, set new
 					Gl.glEnd();												// color and start a new gl_lines section
 					SupplyColor(ShaderIndex, LN.L(19713), new Color4(tmpcol));
 					currcol = tmpcol;
+					bColorSet = true;
 					Gl.glBegin(Gl.GL_LINES);
 				}
 				Vector3 P1 = actLine.Line.p1.Transformed(actLine.ParentNode.WorldTransform.Matrix);			// lines can be endless or just a
