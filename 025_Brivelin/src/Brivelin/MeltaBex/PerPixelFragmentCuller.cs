@@ -253,13 +253,6 @@ namespace Brivelin.MeltaBex
                         {
                             material = SceneManager.DefaultMaterial;
                         }
-                        // Transparent materials are skipped in this style. Because this returns,
-                        // the node's outlines, lines, normals and children are also left out of
-                        // this pass.
-                        if (material.HasTransparency)
-                        {
-                            return;
-                        }
                         if ((SelectionMethod == SelectionMode.Material) && (node.IsSelected))
                         {
                             material = SceneManager.SelectionMaterial;
@@ -281,6 +274,14 @@ namespace Brivelin.MeltaBex
                         else
                         {
                             Gl.glColor3d(1.0, 1.0, 1.0);
+                        }
+
+                        // Transparent materials are skipped in this style. Because this returns,
+                        // the node's outlines, lines, normals and children are also left out of
+                        // this pass.
+                        if (material.HasTransparency)
+                        {
+                            return;
                         }
 
                         RenderDisplayList(displayList);
@@ -725,7 +726,8 @@ namespace Brivelin.MeltaBex
                                 // real face is lit.
                                 if (currEdge.f1 < 0)
                                 {
-                                    normal2 = displayList.FaceNormals[currEdge.f2];
+                                    normal2 = new Vector3();
+                                    normal2.CopyValuesFrom(displayList.FaceNormals[currEdge.f2]);
                                     normal2.TransformDirection(invWorld);
 
                                     if (Vector3.DotProduct(lightDirection, normal2) > 0 && UR == 3)
@@ -737,7 +739,8 @@ namespace Brivelin.MeltaBex
                                 }
                                 else if (currEdge.f2 < 0)
                                 {
-                                    normal1 = displayList.FaceNormals[currEdge.f1];
+                                    normal1 = new Vector3();
+                                    normal1.CopyValuesFrom(displayList.FaceNormals[currEdge.f1]);
                                     normal1.TransformDirection(invWorld);
 
                                     if (Vector3.DotProduct(lightDirection, normal1) > 0 && UR == 3)
@@ -749,8 +752,10 @@ namespace Brivelin.MeltaBex
                                 }
                                 else
                                 {
-                                    normal1 = displayList.FaceNormals[currEdge.f1];
-                                    normal2 = displayList.FaceNormals[currEdge.f2];
+                                    normal1 = new Vector3();
+                                    normal1.CopyValuesFrom(displayList.FaceNormals[currEdge.f1]);
+                                    normal2 = new Vector3();
+                                    normal2.CopyValuesFrom(displayList.FaceNormals[currEdge.f2]);
 
                                     normal1.TransformDirection(invWorld);
                                     normal2.TransformDirection(invWorld);
