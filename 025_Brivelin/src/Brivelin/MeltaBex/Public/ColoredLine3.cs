@@ -12,7 +12,7 @@ namespace Brivelin.MeltaBex.Public
   /// A simple serializable 3D-line class featuring a color and a selected color.
   /// </summary>
   [Serializable]
-  public class ColoredLine3 : ICloneable
+  public class ColoredLine3 : ICloneable, ISerializable
   {
     Line3 line;
     bool endless;
