@@ -633,7 +633,7 @@ namespace Brivelin.MeltaBex.Renderer.OpenGL
         {
           Gl.glEnable(Gl.GL_BLEND);
           // Blend factors are swapped from the usual order because alpha holds transparency: 0
-          // keeps the destination, 1 keeps the source.
+          // keeps the source, 1 keeps the destination.
           Gl.glBlendFunc(Gl.GL_ONE_MINUS_SRC_ALPHA, Gl.GL_SRC_ALPHA);
           // Depth writes are off for blended draws so objects behind can still be drawn.
           Gl.glDepthMask(0);
@@ -853,7 +853,7 @@ namespace Brivelin.MeltaBex.Renderer.OpenGL
       else
         Gl.glEnable(Gl.GL_CULL_FACE);
      
-      currentMaterial = material;
+      currentMaterial = highlighted ? null : material;
     }
 
     #region Render List Buckets
