@@ -717,6 +717,7 @@ namespace Brivelin.MeltaBex.Renderer
 										{
 												Log( "   exception issued by OpenGL when compiling vertex shader: " + ex.Message );
 												Log( "   ==> support is not valid" );
+												Gl.glDeleteShader( aVertexShader );
 												canDoGLSL = false;
 												return;
 										}
@@ -740,8 +741,8 @@ namespace Brivelin.MeltaBex.Renderer
 
 										string theFSText =
 												"uniform sampler2D sample;" +
-												"varying vec2 Tex;" +
-												"void main(){ gl_FragColor = texture2D( sample, Tex ).bgra; }";
+												"varying vec3 Normal;" +
+												"void main(){ gl_FragColor = texture2D( sample, Normal.xy ).bgra; }";
 										theStrings[0] = theFSText;
 										int aFragmentShader = Gl.glCreateShader( Gl.GL_FRAGMENT_SHADER );
 										Gl.glShaderSource( aFragmentShader, 1, theStrings, null );
@@ -793,6 +794,7 @@ namespace Brivelin.MeltaBex.Renderer
 												Log( "   ==> support is not valid" );
 												Gl.glDeleteShader( aVertexShader );
 												Gl.glDeleteShader( aFragmentShader );
+												Gl.glDeleteProgram( theProg );
 												canDoGLSL = false;
 												return;
 										}
