@@ -232,6 +232,7 @@ namespace Brivelin.MeltaBex.Renderer {
 
       // Everything from here on changes global GL state; the finally block restores it and records
       // the light, so every early return and exception still leaves the renderer consistent.
+      bool rendered = false;
       try {
         // We get into the shadow map FBO
         //
@@ -785,10 +786,11 @@ namespace Brivelin.MeltaBex.Renderer {
           Gl.glMatrixMode(Gl.GL_MODELVIEW);
           Gl.glPopMatrix();
         }
+        rendered = true;
       }
       catch {
-        // Any exception while rendering yields -1; the finally block still runs and marks the
-        // entry clean.
+        // Any exception while rendering yields -1; the finally block still runs and leaves the
+        // entry dirty.
         return -1;
       }
       finally {
@@ -820,7 +822,7 @@ namespace Brivelin.MeltaBex.Renderer {
         ldata.view = view_m;
         ldata.proj = proj_m;
         ldata.zFar = zFar;
-        ldata.dirty = false;
+        ldata.dirty = !rendered;
       }
       return sm; // successful return
     }
@@ -907,9 +909,9 @@ namespace Brivelin.MeltaBex.Renderer {
       // Converts the marker radius in pixels to a fraction of the viewport height: a 10-pixel
       // radius on a 500-pixel view gives 0.02.
       double currentProtrubance = 1.0 / Height * SnapPointRadius;
-      // One fan segment per two pixels of radius; integer division means a radius below 2 gives
-      // zero segments and the angle division below is by zero.
-      int Tris = SnapPointRadius / 2;
+      // One fan segment per two pixels of radius; at least three segments are kept so small
+      // radii still give a closed marker and a valid angle division below.
+      int Tris = System.Math.Max(SnapPointRadius / 2, 3);
 
       // Conditionalized color change
       bool prevSel = !measures[0].Selected;
