@@ -95,7 +95,7 @@ namespace Brivelin.MeltaBex.Renderer
 
 			// Now set up the OpenGL light and fire
 			// off the scene for each light (max 2)
-			for (int lightIndex = 0; lightIndex < 2; lightIndex++)
+			for (int lightIndex = 0; lightIndex < 2 && lightIndex < sceneGraph.Lights.Count; lightIndex++)
 			{
 				ILightNode node = sceneGraph.Lights[lightIndex] as ILightNode;
 
@@ -713,7 +713,7 @@ namespace Brivelin.MeltaBex.Renderer
 			Gl.glDisable(Gl.GL_LIGHTING);
 			Gl.glDisable(Gl.GL_DEPTH_TEST);
 			// Depth tests and writes are off so the backdrop never hides the scene drawn after it.
-			Gl.glDisable(Gl.GL_DEPTH_WRITEMASK);
+			Gl.glDepthMask(0);
 			Gl.glDisable(Gl.GL_CULL_FACE);
 
 			if (BackgroundMode != BackgroundMode.GradientColors)
@@ -727,7 +727,7 @@ namespace Brivelin.MeltaBex.Renderer
 				if (imageID < 0)
 				{
 					Gl.glEnable(Gl.GL_DEPTH_TEST);
-					Gl.glEnable(Gl.GL_DEPTH_WRITEMASK);
+					Gl.glDepthMask(1);
 					Gl.glEnable(Gl.GL_CULL_FACE);
 
 					return;
@@ -795,7 +795,7 @@ namespace Brivelin.MeltaBex.Renderer
 			//
 			// Reset settings
 			Gl.glEnable(Gl.GL_DEPTH_TEST);
-			Gl.glEnable(Gl.GL_DEPTH_WRITEMASK);
+			Gl.glDepthMask(1);
 			Gl.glEnable(Gl.GL_CULL_FACE);
 		}
 
