@@ -201,6 +201,7 @@ namespace Brivelin.MeltaBex.SceneGraph
             m_Bounds.Reset();
             m_Vertices.Clear();
             m_InputVertices.Reset();
+            m_Poly = null;
             m_FaceCount = 0;
             m_Faces = null;
             m_EdgeCount = 0;
@@ -504,17 +505,17 @@ namespace Brivelin.MeltaBex.SceneGraph
         /// Turns the pending contour vertices into triangles. Its steps are: drop contours with
         /// fewer than 3 points, reject non-finite positions, make inner contours holes, get a face
         /// normal, repair the vertex normals against it, then triangulate. Every early exit resets
-        /// m_InputVertices and clears the contours, except the two first checks, so a broken face
+        /// m_InputVertices and clears the contours, except the second check, so a broken face
         /// never leaks into the next one.
         /// </summary>
         public virtual void AddFace()
         {
-            // When there are fewer than 3 input vertices, the pending contours are left as they
-            // are while the vertices are reset. Their points then remain in m_Poly and are joined
-            // with the next face's points.
+            // When there are fewer than 3 input vertices, the pending contours are discarded
+            // together with the vertices.
             if (m_InputVertices.Count < 3)
             {
                 m_InputVertices.Reset();
+                m_Poly = null;
                 return;
             }
 
