@@ -470,6 +470,8 @@ namespace Brivelin.MeltaBex.SceneGraph
 		public void AddObject(ISceneNode node)
 		{
             SceneManager.GetRenderLock();
+            try
+            {
 
             SceneNodeList lights = new SceneNodeList();
 			GetAllLights(node,lights);
@@ -535,7 +537,11 @@ namespace Brivelin.MeltaBex.SceneGraph
 				renderer.ObjectAddedToSceneGraph(displayLists);
 			}
 			
-            SceneManager.ReleaseRenderLock();
+            }
+            finally
+            {
+                SceneManager.ReleaseRenderLock();
+            }
         }
 
 		/// <summary>
@@ -551,6 +557,8 @@ namespace Brivelin.MeltaBex.SceneGraph
 		public void RemoveObject(ISceneNode node)
 		{
             SceneManager.GetRenderLock();
+            try
+            {
             SceneNodeList lights = new SceneNodeList();
 			GetAllLights(node,lights);
 			foreach (ISceneNode light in lights)
@@ -628,7 +636,11 @@ namespace Brivelin.MeltaBex.SceneGraph
 
 			node.BoundsChanged -= new EventHandler(UpdateBounds);
 			this.m_BoundsNotUpdated = true;
-            SceneManager.ReleaseRenderLock();
+            }
+            finally
+            {
+                SceneManager.ReleaseRenderLock();
+            }
         }
 
         /// <summary>
