@@ -133,6 +133,7 @@ namespace Brivelin.MeltaBex
 		{
 			bool onTop = false;
 			float width = 1.0f;
+			bool selected = false;
 
 			Gl.glLineWidth(width);
 			Gl.glBegin(Gl.GL_LINES);
@@ -142,12 +143,13 @@ namespace Brivelin.MeltaBex
 				// A line batch is closed and restarted whenever depth testing, width or selection
 				// changes. Those states cannot change inside glBegin/glEnd, so they are set
 				// between batches.
-				if (onTop != line.StayOnTop || Math.Abs(line.Width - width) > 1e-05f || line.Selected)
+				if (onTop != line.StayOnTop || Math.Abs(line.Width - width) > 1e-05f || line.Selected || selected)
 				{
 					Gl.glEnd();
 
 					onTop = line.StayOnTop;
 					width = line.Width;
+					selected = line.Selected;
 
 					if (onTop)
 						Gl.glDisable(Gl.GL_DEPTH_TEST);
@@ -332,6 +334,9 @@ namespace Brivelin.MeltaBex
 							if (material.Transparency > 0.25)
 								return;
 						}
+						
+						if (material == null)
+							material = SceneManager.DefaultMaterial;
 						
 						if (SelectionMethod == SelectionMode.Material && node.IsSelected)
 						{
