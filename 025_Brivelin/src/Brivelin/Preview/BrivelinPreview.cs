@@ -379,6 +379,7 @@ namespace Brivelin.Preview {
 								Vector3 unsnap = delta - snapOffset;
 								snapOffset.SetValues( 0.0, 0.0, 0.0 );
 								movingNode.TransformControl.MoveBy( unsnap );
+								delta.SetValues( 0.0, 0.0, 0.0 );
 								movingNode.HasGhost = false;
 							}
 							// SnapObjects writes the correction into snapOffset. Offsets of 0.001
@@ -576,6 +577,8 @@ namespace Brivelin.Preview {
 								if ( measurePickingChain ) {
 									// Next measurement starts where this one ended
 									Measurement3D next = scene.NewMeasure();
+									next.Factor = measurementFactor;
+									next.Label = measurementLabel;
 									next.Node1 = pickMeasure.Node2;
 									next.Position1.CopyValuesFrom( pickMeasure.Position2 );
 									pickMeasure.Selected = false;
@@ -2245,12 +2248,12 @@ namespace Brivelin.Preview {
 			string savePath =
 				Environment.GetFolderPath(
 					Environment.SpecialFolder.LocalApplicationData ) +
-				@"Brivelin\imports\";
+				@"\Brivelin\imports\";
 			if ( !System.IO.Directory.Exists( savePath ) ) {
 				savePath =
 					Environment.GetFolderPath(
 						Environment.SpecialFolder.CommonApplicationData ) +
-					@"Brivelin\imports\";
+					@"\Brivelin\imports\";
 				if ( !System.IO.Directory.Exists( savePath ) ) {
 					DialogResult result = MessageBox.Show(
 						ResourceHelper.GetString("Msg_NoDocDir"),
@@ -2290,6 +2293,8 @@ namespace Brivelin.Preview {
 				// reachable.
 				pipe.Open();
 			} catch {
+				if ( pipe != null )
+					pipe.Dispose();
 				DialogResult result = MessageBox.Show(
 					ResourceHelper.GetString("Msg_NoBrivelin"),
 					ResourceHelper.GetString("Msg_Title") );
@@ -2303,6 +2308,8 @@ namespace Brivelin.Preview {
 						System.IO.File.Copy( orgPath, savePathWithFile, false );
 				} else {
 					bool worked = scene.SaveAsObject( savePathWithFile );
+					if ( !worked )
+						throw new System.IO.IOException();
 				}
 				pipe.Send( savePathWithFile );
 			} catch {
@@ -2367,7 +2374,7 @@ namespace Brivelin.Preview {
 					raytraceProgressFunc( this, args );
 				if ( eventCallback != null )
 					eventCallback.RaytraceProgressAbort( this, args );
-				e.Abort = args.Abort && !blocked;
+				e.Abort = args.Abort || !blocked;
 			}
 		}
 
@@ -2389,12 +2396,16 @@ namespace Brivelin.Preview {
 			raytracer.AAMode = AAMode;
 			raytracer.ProgressAbort += RaytraceProgressFunc;
 			blocked = true;
-			raytracer.Render( scene, camera );
-			blocked = false;
-			Bitmap theOut = raytracer.Target;
-			raytracer.LostWindow();
-			SceneManager.DisposeRenderer( raytracer );
-			this.Cursor = cursor;
+			Bitmap theOut = null;
+			try {
+				raytracer.Render( scene, camera );
+				theOut = raytracer.Target;
+			} finally {
+				blocked = false;
+				raytracer.LostWindow();
+				SceneManager.DisposeRenderer( raytracer );
+				this.Cursor = cursor;
+			}
 			return theOut;
 		}
 		/// <summary>
@@ -2487,11 +2498,14 @@ namespace Brivelin.Preview {
 			raytracer.AAMode = raytraceAAMode;
 			raytracer.ProgressAbort += RaytraceProgressFunc;
 			blocked = true;
-			raytracer.Render( scene, camera );
-			blocked = false;
-			raytracer.LostWindow();
-			SceneManager.DisposeRenderer( raytracer );
-			this.Cursor = cursor;
+			try {
+				raytracer.Render( scene, camera );
+			} finally {
+				blocked = false;
+				raytracer.LostWindow();
+				SceneManager.DisposeRenderer( raytracer );
+				this.Cursor = cursor;
+			}
 		}
 
 		public void RotateViewLeft( double angle, bool redraw ) {
@@ -2667,7 +2681,7 @@ namespace Brivelin.Preview {
 			ISceneNode object1 = SceneManager.LoadSceneNode( fileName );
 			if ( object1 != null ) {
 				scene.AddObject( object1 );
-				invokeObjectAddedFunc( null, new Vector3( 0.0, 0.0, 0.0 ), false );
+				invokeObjectAddedFunc( object1, new Vector3( 0.0, 0.0, 0.0 ), false );
 			}
 			Redraw();
 			return object1;
