@@ -315,12 +315,11 @@ namespace EasyPreview2
 					}
 				}
 
-				Poly3Ex tmpPoly = newPoly.Clone() as Poly3Ex;
-				// The copy of the front face is reversed so it faces the opposite way from the
-				// back face. Both caps are added after the sides.
+				Poly3Ex tmpPoly = newPoly2.Clone() as Poly3Ex;
+				// The copy of the back face is reversed so it faces the opposite way from the
+				// front face. The back cap is added after the sides.
 				tmpPoly.Revert();
 				i0 = retVal.Add(tmpPoly);
-				i0 = retVal.Add(newPoly2);
 			}
 			return retVal;
 		}
