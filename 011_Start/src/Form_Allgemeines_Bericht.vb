@@ -272,7 +272,7 @@ Public Class Form_Allgemeines_Bericht
             Menu_Tabelle_Entfernen_Spalte.Enabled = False
             Menu_Tabelle_Entfernen_Zeile.Enabled = False
         Else
-            Menu_Tabelle_Entfernen_Tabelle.Enabled = table.Columns.CanRemove
+            Menu_Tabelle_Entfernen_Tabelle.Enabled = True
             Menu_Tabelle_Entfernen_Spalte.Enabled = table.Columns.CanRemove
             Menu_Tabelle_Entfernen_Zeile.Enabled = table.Rows.CanRemove
         End If
