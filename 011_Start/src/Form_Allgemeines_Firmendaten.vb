@@ -65,8 +65,8 @@ Public Class Form_Allgemeines_Firmendaten
         Try
             Dim i As Integer
 
-            ' This replaces the translated caption set in the constructor with a fixed text.
-            Me.Text = "Firmendaten"
+            ' Sets the same translated caption as the constructor.
+            Me.Text = MySprache(My.Settings.Beschriftung_Firmendaten)
 
             Me.Text_Name_1.Text = VB_Allgemein.Firmendaten.Name_1
             Me.Text_Name_2.Text = VB_Allgemein.Firmendaten.Name_2
@@ -140,7 +140,7 @@ Public Class Form_Allgemeines_Firmendaten
                 VB_Version.Scale_Import = Me.Track_Scale_Import.Value
                 VB_Version.Scale_Print = Me.Track_Scale_Print.Value
 
-                VB_Version.Decimaltrennzeichen = GetItemData(Me.Auswahl_Dezimaltrennzeichen, Me.Auswahl_Dezimaltrennzeichen.SelectedIndex)
+                If Me.Auswahl_Dezimaltrennzeichen.SelectedIndex >= 0 Then VB_Version.Decimaltrennzeichen = GetItemData(Me.Auswahl_Dezimaltrennzeichen, Me.Auswahl_Dezimaltrennzeichen.SelectedIndex)
 
                 ' Key names do not always follow the property names. Projekt_Temp stores TempPfad,
                 ' and the scale keys use a hyphen where the properties use an underscore.
@@ -172,7 +172,7 @@ Public Class Form_Allgemeines_Firmendaten
         End Try
     End Sub
 
-    Private Sub Text_Enter(sender As Object, e As EventArgs) Handles Label_F_Name_1.Enter, Label_F_Name_2.Enter, Label_F_Strasse.Enter, Label_F_PLZ.Enter, Label_F_Ort.Enter, Label_F_Telefon.Enter, Label_F_Fax.Enter, Label_F_EMail.Enter
+    Private Sub Text_Enter(sender As Object, e As EventArgs) Handles Text_Name_1.Enter, Text_Name_2.Enter, Text_Strasse.Enter, Text_PLZ.Enter, Text_Ort.Enter, Text_Telefon.Enter, Text_Fax.Enter, Text_EMail.Enter
         Try
             Text_Markieren(sender)
         Catch ex As Exception
