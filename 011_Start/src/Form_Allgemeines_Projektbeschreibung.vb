@@ -126,9 +126,13 @@ Public Class Form_Allgemeines_Projektbeschreibung
       Text_Bemerkung.Text = VB_Allgemein.Projektadressen.Objekt_Bemerkung
 
       ' If Ausstellungsdatum lies outside the picker's MinDate..MaxDate range, this setter throws.
-      ' The catch then skips every assignment below, so the Bauherr, Architekt and Fachplaner tabs
-      ' open empty.
-      DateAktuell.Value = VB_Allgemein.Projektadressen.Ausstellungsdatum
+      ' The error is shown here and loading continues, so the Bauherr, Architekt and Fachplaner
+      ' tabs are still filled.
+      Try
+        DateAktuell.Value = VB_Allgemein.Projektadressen.Ausstellungsdatum
+      Catch ex As Exception
+        MsgBox(ex.Message)
+      End Try
 
       Text_BH_Name_1.Text = VB_Allgemein.Projektadressen.Eigentuemer_Name_1
       Text_BH_Name_2.Text = VB_Allgemein.Projektadressen.Eigentuemer_Name_2
