@@ -122,7 +122,7 @@ Public Class Form_Berechnungen_Uebersicht
             Next I
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -242,7 +242,7 @@ Public Class Form_Berechnungen_Uebersicht
                             End If
                         End With
                         I += 1
-                    Loop Until I > 200
+                    Loop Until I > 500
                 End If
             Next K
         Catch ex As Exception
