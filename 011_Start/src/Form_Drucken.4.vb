@@ -326,6 +326,7 @@ Partial Public Class Form_Drucken
                                                         Datei_Seitenzahl(Anzahl_Druckvorlagen) = CStr(Print_Seitenzahl(Datei_Ausgabe(Anzahl_Druckvorlagen)))
                                                         Anzahl_Seiten = CInt(Anzahl_Seiten + CDbl(Datei_Seitenzahl(Anzahl_Druckvorlagen)))
                                                     Case "PDF"
+                                                        If VB_Randbedingungen.Ausdruck_Was = 2 Then Exit Select
                                                         L += 1
                                                         Text_Druckvorgang.Text = MySprache(My.Settings.Meldung_Drucken_10)
                                                         Anzahl_Druckvorlagen += 1
@@ -555,6 +556,7 @@ Partial Public Class Form_Drucken
                 ' depends on them.
                 Anzahl_Druckvorlagen += 1
                 PDF_Ausgabe(Anzahl_Druckvorlagen) = VB_Version.TempPfad & "\Druck_Bericht_" & VB_Version.Bildnummer & ".pdf"
+                Datei_Ausgabe(Anzahl_Druckvorlagen) = ""
                 ' The user's report PDF is copied into the temp folder under this run's number, so
                 ' the merge loop can treat it like any other slot. Bericht_Datei is appended to
                 ' TempPfad with no separator, so it must carry its own leading backslash. An
@@ -587,7 +589,7 @@ Partial Public Class Form_Drucken
                 ' file, which is then opened below.
                 vorschau = New PreviewFile(Datei_Ausgabe(0), False)
                 For I = 1 To Anzahl_Druckvorlagen
-                    vorschau.Append(Datei_Ausgabe(I))
+                    If Datei_Ausgabe(I) <> "" Then vorschau.Append(Datei_Ausgabe(I))
                 Next
 
                 vorschau.Dispose()
