@@ -189,6 +189,9 @@ Partial Public Class Form_Drucken
                                                                                               .Gleichwertigkeit.Art, .Gleichwertigkeit.Bauelement_Typ, .Gleichwertigkeit.Bauelement_Referenzwert_Ersatz,
                                                                                               .Gleichwertigkeit.Bauelement_Referenzwert_Detailliert, .Gleichwertigkeit.Kategorie_Beiblatt,
                                                                                               ImageList1.Images(0), ImageList1.Images(1)))
+                                    Bild3D.Dispose()
+                                    Bild_Bauteil.Dispose()
+                                    Bild_Isotherm.Dispose()
                                 Case "ManValue"
 
                                     ImageList1.Images.Clear()
