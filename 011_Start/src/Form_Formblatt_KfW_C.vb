@@ -129,8 +129,8 @@ Public Class Form_Formblatt_KfW_C
                 .KFW_Ausstellungsdatum = Text_Objekt_Ausstelldatum.Value
                 ' Stores the item data, not the displayed text, so the saved value survives a
                 ' change of display language.
-                .KFW_Energieeffizienzstufe = VB6.GetItemData(Combo_Energieeffizienstufe, Combo_Energieeffizienstufe.SelectedIndex)
-                .KFW_Basis = VB6.GetItemData(Combo_KfW_Basis, Combo_KfW_Basis.SelectedIndex)
+                If Combo_Energieeffizienstufe.SelectedIndex >= 0 Then .KFW_Energieeffizienzstufe = VB6.GetItemData(Combo_Energieeffizienstufe, Combo_Energieeffizienstufe.SelectedIndex)
+                If Combo_KfW_Basis.SelectedIndex >= 0 Then .KFW_Basis = VB6.GetItemData(Combo_KfW_Basis, Combo_KfW_Basis.SelectedIndex)
             End With
         Catch ex As Exception
             MsgBox(ex.Message & "-" & ex.StackTrace)
