@@ -205,7 +205,7 @@ Partial Public Class Form_Gleichwertig_Suche
     Public Sub Nav_XML_Laden()
         Try
             'Moegliche Typen: Element, Text, Whitespace, NodeListLength, NamedNodeMapLength
-            Dim VB_XML_Reader As System.Xml.XmlReader = New System.Xml.XmlTextReader(My.Application.Info.DirectoryPath + "\Katalog2019\NavDaten.XML") With {.XmlResolver = Nothing}
+            Using VB_XML_Reader As System.Xml.XmlReader = New System.Xml.XmlTextReader(My.Application.Info.DirectoryPath + "\Katalog2019\NavDaten.XML") With {.XmlResolver = Nothing}
             ' Numbering restarts at 0, so a reload writes over the same slots from record 1.
             ' Fields missing from the file keep whatever the slot held before.
             XML_Nr = 0
@@ -236,6 +236,7 @@ Partial Public Class Form_Gleichwertig_Suche
                 End While
                 .Close()
             End With
+            End Using
             'Anzahl der Wärmebrücken ermitteln
             Dim VB_Var As Single
             ' The total is rebuilt from scratch on each load. If reading fails earlier, the
