@@ -171,6 +171,7 @@ Public Class Form_Katalog_Detail
             Daten_Laden()
         Catch ex As Exception
             MsgBox(ex.Message)
+            Me.Close()
         End Try
     End Sub
 
@@ -579,6 +580,9 @@ Public Class Form_Katalog_Detail
         Dim INI As New Modul_INI(My.Application.Info.DirectoryPath & "\Katalog\DIN\" & VB_Waermebruecke(Form_Guid_Nr).Katalog.Verzeichnis & "\BauteilDaten.dat")
         Dim Path As String
         Dim BildAustausch As String
+        Dim Alt_Bild_1 As Drawing.Image = UltraPictureBox1.Image
+        Dim Alt_Bild_2 As Drawing.Image = UltraPictureBox2.Image
+        Dim Alt_Bild_3 As Drawing.Image = UltraPictureBox3.Image
 
         Path = My.Application.Info.DirectoryPath & "\Katalog\DIN\" & VB_Waermebruecke(Form_Guid_Nr).Katalog.Verzeichnis
 
@@ -639,6 +643,9 @@ Public Class Form_Katalog_Detail
                 UltraPictureBox3.Image = Drawing.Image.FromFile(Path & "\Bild-3.gif")
             End If
         End If
+        If Alt_Bild_1 IsNot Nothing AndAlso Alt_Bild_1 IsNot UltraPictureBox1.Image Then Alt_Bild_1.Dispose()
+        If Alt_Bild_2 IsNot Nothing AndAlso Alt_Bild_2 IsNot UltraPictureBox2.Image Then Alt_Bild_2.Dispose()
+        If Alt_Bild_3 IsNot Nothing AndAlso Alt_Bild_3 IsNot UltraPictureBox3.Image Then Alt_Bild_3.Dispose()
     End Sub
 
     Private Sub U_Wert_Fuellen()
