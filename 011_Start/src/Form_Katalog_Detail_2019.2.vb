@@ -206,11 +206,11 @@ Partial Public Class Form_Katalog_Detail_2019
     Private Sub Button_Abbrechen_Click(sender As Object, e As EventArgs) Handles Button_Abbrechen.Click
         Try
             Dim i As Integer
+            Dim Laenge As Single
             ' A zero length marks the entry as never completed, so cancelling frees its slot
-            ' instead of keeping an empty bridge. Non-numeric or empty text makes this conversion
-            ' throw. The catch then shows the error and the dialog stays open, because Me.Close is
-            ' skipped.
-            If CType(Text_Laenge.Text, Single) = 0 Then
+            ' instead of keeping an empty bridge. Empty text counts as zero; other non-numeric
+            ' text keeps the slot and the dialog still closes.
+            If String.IsNullOrWhiteSpace(Text_Laenge.Text) OrElse (Single.TryParse(Text_Laenge.Text, Laenge) AndAlso Laenge = 0) Then
                 For i = 0 To 200
                     With VB_Waermebruecke(i)
                         ' Every slot carrying this GUID is cleared, not just the one stored in
