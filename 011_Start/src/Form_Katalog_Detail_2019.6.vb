@@ -75,8 +75,9 @@ Partial Public Class Form_Katalog_Detail_2019
             Text_Pfad = My.Application.Info.DirectoryPath & "\Katalog2019\DIN\" & VB_Waermebruecke(Form_Guid_Nr).Katalog.Verzeichnis & "\" & VB_Waermebruecke(Form_Guid_Nr).Katalog.Verzeichnis & ".pdf"
 
             If System.IO.File.Exists(Text_Pfad) Then
-                Dim DatenausgabeForm As New Form_PDF(Text_Pfad)
-                DatenausgabeForm.ShowDialog()
+                Using DatenausgabeForm As New Form_PDF(Text_Pfad)
+                    DatenausgabeForm.ShowDialog()
+                End Using
             Else
                 MsgBox(MySprache(My.Settings.Meldung_PDF_nicht_gefunden), MsgBoxStyle.OkOnly, MySprache(My.Settings.Beschriftung_Dokumentenfehler))
             End If
