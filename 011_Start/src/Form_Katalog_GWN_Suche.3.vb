@@ -409,9 +409,10 @@ Partial Public Class Form_Katalog_GWN_Suche
     ''' </summary>
     Public Sub Nav_XML_Laden()
 
+        Dim reader As XmlReader = Nothing
         Try
             ' The file is looked up below the application's install directory.
-            Dim reader As XmlReader = New XmlTextReader(My.Application.Info.DirectoryPath & "\Gleichwertigkeitsnachweis\NavDaten.XML")
+            reader = New XmlTextReader(My.Application.Info.DirectoryPath & "\Gleichwertigkeitsnachweis\NavDaten.XML")
             ' The counter starts at 0 and rises on each Waermebruecke element, so records are
             ' numbered from 1. Any text that comes before the first record goes into slot 0.
             XML_Nr = 0
@@ -465,6 +466,7 @@ Partial Public Class Form_Katalog_GWN_Suche
             XML_eingelesen = True
 
         Catch ex As Exception
+            If reader IsNot Nothing Then reader.Close()
             MsgBox(ex.Message & " / " & Chr(13) & ex.StackTrace)
         End Try
     End Sub
