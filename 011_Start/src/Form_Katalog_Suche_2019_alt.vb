@@ -740,10 +740,10 @@ Public Class Form_Katalog_Suche_2019_alt
                 ' All four files Bild-0.gif to Bild-3.gif must exist. If one is missing, the boxes
                 ' before it already show the new entry while the text fields keep the previous
                 ' one.
-                PictureBox1.Image = Image.FromFile(pfad & "\Bild-0.gif")
-                PictureBox2.Image = Image.FromFile(pfad & "\Bild-1.gif")
-                PictureBox3.Image = Image.FromFile(pfad & "\Bild-2.gif")
-                PictureBox4.Image = Image.FromFile(pfad & "\Bild-3.gif")
+                Bild_setzen(PictureBox1, pfad & "\Bild-0.gif")
+                Bild_setzen(PictureBox2, pfad & "\Bild-1.gif")
+                Bild_setzen(PictureBox3, pfad & "\Bild-2.gif")
+                Bild_setzen(PictureBox4, pfad & "\Bild-3.gif")
 
                 ' Daten eintragen suchen
                 For Z = 1 To 500  ',  in der Reihenfolge der Einträge in der NavTabelle
@@ -808,6 +808,13 @@ Public Class Form_Katalog_Suche_2019_alt
 
     End Sub
 
+    Private Sub Bild_setzen(ByVal Box As PictureBox, ByVal Datei As String)
+        Dim Neu As Image = Image.FromStream(New MemoryStream(File.ReadAllBytes(Datei)))
+        Dim Alt As Image = Box.Image
+        Box.Image = Neu
+        If Alt IsNot Nothing Then Alt.Dispose()
+    End Sub
+
     Private Sub PDFSymbol_Click(sender As Object, e As EventArgs) Handles PDFSymbol.Click
 
         Me.Cursor = Cursors.WaitCursor
@@ -836,10 +843,10 @@ Public Class Form_Katalog_Suche_2019_alt
         Dim pfad As String = My.Application.Info.DirectoryPath & "\Katalog2019\DIN\" & VB_Verzeichnis_WB
 
         ' The JPEGs are written beside the GIFs and overwrite earlier files of the same name.
-        PictureBox1.Image.Save(pfad & "\Bild-0.jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
-        PictureBox2.Image.Save(pfad & "\Bild-1.jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
-        PictureBox3.Image.Save(pfad & "\Bild-2.jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
-        PictureBox4.Image.Save(pfad & "\Bild-3.jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+        If PictureBox1.Image IsNot Nothing Then PictureBox1.Image.Save(pfad & "\Bild-0.jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+        If PictureBox2.Image IsNot Nothing Then PictureBox2.Image.Save(pfad & "\Bild-1.jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+        If PictureBox3.Image IsNot Nothing Then PictureBox3.Image.Save(pfad & "\Bild-2.jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+        If PictureBox4.Image IsNot Nothing Then PictureBox4.Image.Save(pfad & "\Bild-3.jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
 
     End Sub
 
