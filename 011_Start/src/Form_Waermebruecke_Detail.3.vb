@@ -436,7 +436,7 @@ Partial Public Class Form_Waermebruecke_Detail
                 If Index < 0 Then Index = 0
                 If Index > .Items.Count - 1 Then Index = .Items.Count - 1
                 If RemoveSelection = True Then .SelectedItems.Clear()
-                If Index < .Items.Count Then
+                If Index >= 0 AndAlso Index < .Items.Count Then
                     With .Items(Index)
                         .Selected = True
                         .EnsureVisible()
