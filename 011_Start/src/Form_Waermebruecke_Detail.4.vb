@@ -310,6 +310,7 @@ Partial Public Class Form_Waermebruecke_Detail
                     Dim FENSTER As New Form_Waermebruecke_Randbedingungen_Detail(Form_Guid, ListView_Randbedingungen.Items(i).Tag)
 
                     FENSTER.ShowDialog()
+                    FENSTER.Dispose()
 
                 End If
             Next
@@ -433,6 +434,7 @@ Partial Public Class Form_Waermebruecke_Detail
                         Dim FENSTER As New Form_Waermebruecke_UWert_Detail(Form_Guid, .GUID)
 
                         FENSTER.ShowDialog()
+                        FENSTER.Dispose()
 
                         ListView_fuellen()
 
@@ -459,6 +461,7 @@ Partial Public Class Form_Waermebruecke_Detail
                     Dim FENSTER As New Form_Waermebruecke_UWert_Detail(Form_Guid, ListView_UWert.Items(i).Tag)
 
                     FENSTER.ShowDialog()
+                    FENSTER.Dispose()
 
                 End If
             Next
@@ -621,6 +624,7 @@ Partial Public Class Form_Waermebruecke_Detail
                         Dim FENSTER As New Form_Waermebruecke_Material_Detail(Form_Guid, .GUID)
 
                         FENSTER.ShowDialog()
+                        FENSTER.Dispose()
 
                         ListView_fuellen()
 
@@ -647,6 +651,7 @@ Partial Public Class Form_Waermebruecke_Detail
                     Dim FENSTER As New Form_Waermebruecke_Material_Detail(Form_Guid, ListView_Material.Items(i).Tag)
 
                     FENSTER.ShowDialog()
+                    FENSTER.Dispose()
 
                 End If
             Next
