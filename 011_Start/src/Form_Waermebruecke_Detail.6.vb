@@ -66,6 +66,18 @@ Partial Public Class Form_Waermebruecke_Detail
                     End If
                     Group_Kategorie.Visible = True
                     Group_Bauteillaenge.Visible = True
+                    Label_Laenge.Visible = True
+                    Einheit_Laenge.Visible = True
+                    UltraPictureBox1.Visible = True
+                    UltraPictureBox2.Visible = True
+                    UltraPictureBox3.Visible = True
+                    UltraPictureBox4.Visible = True
+                    Label_Kennung.Visible = True
+                    Text_Kennung.Visible = True
+                    Label_Lage.Visible = True
+                    Text_Lage.Visible = True
+                    Label_Quelle.Visible = True
+                    Combo_Quelle.Visible = True
                     Label_Psi_Manuell.Visible = False
                     Text_Psi_Manuell.Visible = False
                     Einheit_Psi_Manuell.Visible = False
@@ -118,6 +130,16 @@ Partial Public Class Form_Waermebruecke_Detail
                         TabControl.Tabs("varianten").Visible = False
                     End If
                     Group_Kategorie.Visible = True
+                    UltraPictureBox1.Visible = True
+                    UltraPictureBox2.Visible = True
+                    UltraPictureBox3.Visible = True
+                    UltraPictureBox4.Visible = True
+                    Label_Kennung.Visible = True
+                    Text_Kennung.Visible = True
+                    Label_Lage.Visible = True
+                    Text_Lage.Visible = True
+                    Label_Quelle.Visible = True
+                    Combo_Quelle.Visible = True
                     ' The 2-dim. calculation takes no component length here, so the length group
                     ' and the formula inputs are hidden.
                     Group_Bauteillaenge.Visible = False
@@ -152,6 +174,16 @@ Partial Public Class Form_Waermebruecke_Detail
 
                     Group_Kategorie.Visible = True
                     Group_Bauteillaenge.Visible = False
+                    UltraPictureBox1.Visible = True
+                    UltraPictureBox2.Visible = True
+                    UltraPictureBox3.Visible = True
+                    UltraPictureBox4.Visible = True
+                    Label_Kennung.Visible = True
+                    Text_Kennung.Visible = True
+                    Label_Lage.Visible = True
+                    Text_Lage.Visible = True
+                    Label_Quelle.Visible = True
+                    Combo_Quelle.Visible = True
                     Label_Psi_Manuell.Visible = False
                     Text_Psi_Manuell.Visible = False
                     Einheit_Psi_Manuell.Visible = False
@@ -214,6 +246,14 @@ Partial Public Class Form_Waermebruecke_Detail
                     Group_Bauteillaenge.Width = 962
                     Group_Kategorie.Visible = True
                     Group_Bauteillaenge.Visible = True
+                    Label_Laenge.Visible = True
+                    Einheit_Laenge.Visible = True
+                    Label_Kennung.Visible = True
+                    Text_Kennung.Visible = True
+                    Label_Lage.Visible = True
+                    Text_Lage.Visible = True
+                    Label_Quelle.Visible = True
+                    Combo_Quelle.Visible = True
                     Label_Psi_Manuell.Visible = True
                     Text_Psi_Manuell.Visible = True
                     Einheit_Psi_Manuell.Visible = True
@@ -320,9 +360,10 @@ Partial Public Class Form_Waermebruecke_Detail
         Try
             Dim filename As String = VB_Version.TempPfad & "\" & Form_Guid & "_PDF" & ".PDF"
             If File.Exists(filename) Then
-                Dim form As New Form_PDF(filename)
-                ' Shown modally, so the wait cursor stays until the viewer is closed.
-                form.ShowDialog()
+                Using form As New Form_PDF(filename)
+                    ' Shown modally, so the wait cursor stays until the viewer is closed.
+                    form.ShowDialog()
+                End Using
             Else
                 MsgBox(MySprache(My.Settings.Meldung_PDF_nicht_gefunden), , MySprache(My.Settings.Beschriftung_Dokumentenfehler))
             End If
