@@ -165,7 +165,7 @@ Partial Class Form_Waermebruecke_Material_Detail
         Me.Text_LambdaX.Enabled = False
         Me.Text_LambdaX.Increment = New Decimal(New Integer() {1, 0, 0, 131072})
         Me.Text_LambdaX.Location = New System.Drawing.Point(172, 86)
-        Me.Text_LambdaX.Maximum = New Decimal(New Integer() {10, 0, 0, 0})
+        Me.Text_LambdaX.Maximum = New Decimal(New Integer() {1000, 0, 0, 0})
         Me.Text_LambdaX.Name = "Text_LambdaX"
         Me.Text_LambdaX.Size = New System.Drawing.Size(98, 23)
         Me.Text_LambdaX.TabIndex = 2
