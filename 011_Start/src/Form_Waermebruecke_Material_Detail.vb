@@ -238,6 +238,7 @@ Public Class Form_Waermebruecke_Material_Detail
                     ' afterwards to show changes.
                     Dim Form As New Form_Waermebruecke_Material_Koordinaten_Detail(Form_Guid, Form_Guid_Material, ListView_Koordinaten.Items(i).Tag)
                     Form.ShowDialog()
+                    Form.Dispose()
                 End If
             Next
             ListView_fuellen()
@@ -256,6 +257,7 @@ Public Class Form_Waermebruecke_Material_Detail
                         .GUID = Guid.NewGuid.ToString
                         Dim Form As New Form_Waermebruecke_Material_Koordinaten_Detail(Form_Guid, Form_Guid_Material, .GUID)
                         Form.ShowDialog()
+                        Form.Dispose()
                         ListView_fuellen()
                         Exit Sub
                     End If
@@ -272,6 +274,7 @@ Public Class Form_Waermebruecke_Material_Detail
                 If ListView_Koordinaten.Items(i).Selected Then
                     Dim Form As New Form_Waermebruecke_Material_Koordinaten_Detail(Form_Guid, Form_Guid_Material, ListView_Koordinaten.Items(i).Tag)
                     Form.ShowDialog()
+                    Form.Dispose()
                 End If
             Next
             ListView_fuellen()
@@ -289,10 +292,10 @@ Public Class Form_Waermebruecke_Material_Detail
                         With VB_Waermebruecke(Form_Guid_Nr).InputDataAreaList(Form_Guid_Material_Nr).GeometryList(i)
                             If .GUID = ListView_Koordinaten.Items(z).Tag Then
                                 .GUID = ""
-                                ' Closes the gap by shifting slots i+1 to 20 down one place and
-                                ' freeing slot 20; slots above 20 are not moved. Example: deleting
-                                ' slot 3 moves 4 to 3, 5 to 4, and so on up to 20 to 19.
-                                Positionsnummer_Koordinaten_Aufruecken(i, 20)
+                                ' Closes the gap by shifting slots i+1 to 100 down one place and
+                                ' freeing slot 100. Example: deleting
+                                ' slot 3 moves 4 to 3, 5 to 4, and so on up to 100 to 99.
+                                Positionsnummer_Koordinaten_Aufruecken(i, 100)
                                 ListView_fuellen()
                                 ' Reselects the same row position, clamped to the new last row.
                                 LV_SelectFocus(ListView_Koordinaten, z)
