@@ -80,14 +80,19 @@ Public Class Form_Waermebruecke_PDF_einlesen
             End If
 
 
-            ' A slot is free when its GUID is empty. If all 200 slots are taken, nothing is stored
-            ' and the form still closes.
+            ' A slot is free when its GUID is empty. If all 200 slots are taken, a message is shown
+            ' and the form stays open.
             For i = 1 To 200
                 With VB_Waermebruecke(i)
                     If .GUID = "" Then
-                        ' The slot is filled before the PDF is copied, so an exception during the
-                        ' copy leaves the entry filled and skips Close.
-                        .GUID = Guid.NewGuid.ToString
+                        ' The PDF is copied before the slot is filled, so an exception during the
+                        ' copy leaves the slot free and skips Close.
+                        Dim NeueGUID As String = Guid.NewGuid.ToString
+
+                        'PDF Kopie ablegen
+                        System.IO.File.Copy(CType(Text_PDF.Text, String), VB_Version.TempPfad & "\" & NeueGUID & "_PDF.PDF", True)
+
+                        .GUID = NeueGUID
                         .Aktiv = True
                         .Bezeichnung = Text_Bezeichnung.Text
                         .CalcType = "PDF"
@@ -101,13 +106,15 @@ Public Class Form_Waermebruecke_PDF_einlesen
                             .Remark4 = Text_Bemerkung_4.Text
                         End With
 
-                        'PDF Kopie ablegen
-                        System.IO.File.Copy(CType(Text_PDF.Text, String), VB_Version.TempPfad & "\" & .GUID & "_PDF.PDF", True)
-
                         Exit For
                     End If
                 End With
             Next
+
+            If i > 200 Then
+                MsgBox("Kein freier Speicherplatz für Wärmebrücken vorhanden.")
+                Exit Sub
+            End If
 
             ' Verlassen
             Close()
@@ -150,8 +157,9 @@ Public Class Form_Waermebruecke_PDF_einlesen
             ' File.Exists is False for an empty path, so without a chosen file only the message
             ' appears.
             If System.IO.File.Exists(Pfad) Then
-                Dim frm As New Form_PDF(Pfad)
-                frm.ShowDialog()
+                Using frm As New Form_PDF(Pfad)
+                    frm.ShowDialog()
+                End Using
             Else
                 MsgBox(MySprache(My.Settings.Meldung_PDF_nicht_gefunden), MsgBoxStyle.OkOnly, MySprache(My.Settings.Beschriftung_Dokumentenfehler))
             End If
