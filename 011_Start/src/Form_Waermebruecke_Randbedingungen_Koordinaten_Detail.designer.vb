@@ -117,7 +117,7 @@ Partial Class Form_Waermebruecke_Randbedingungen_Koordinaten_Detail
         Me.Text_X.Enabled = False
         Me.Text_X.Increment = New Decimal(New Integer() {1, 0, 0, 131072})
         Me.Text_X.Location = New System.Drawing.Point(172, 86)
-        Me.Text_X.Maximum = New Decimal(New Integer() {10, 0, 0, 0})
+        Me.Text_X.Maximum = New Decimal(New Integer() {1000, 0, 0, 0})
         Me.Text_X.Name = "Text_X"
         Me.Text_X.Size = New System.Drawing.Size(98, 23)
         Me.Text_X.TabIndex = 2
