@@ -60,6 +60,11 @@ Public Class Form_Waermebruecke_Texte_Automatik
                     Text_Name.Select()
                     Exit Sub
                 End If
+                If Check_Position_Aktiv.Value = True AndAlso Text_Position.Text = "" Then
+                    MsgBox(MySprache(My.Settings.Meldung_fehlende_Positionsbezeichnung))
+                    Text_Position.Select()
+                    Exit Sub
+                End If
 
                 ' Liste der W-Brücken 
                 For VarInt = 1 To 200
@@ -87,8 +92,8 @@ Public Class Form_Waermebruecke_Texte_Automatik
             ' Nummer was reset just above, so position labels count from 1 on their own, apart
             ' from the names.
             If Check_Position_Aktiv.Value = True Then
-                ' If this check fails, the names set in the first pass stay changed and the form
-                ' stays open.
+                ' This check also runs before the first pass, so if it fails no name has changed
+                ' and the form stays open.
                 If Text_Position.Text = "" Then
                     MsgBox(MySprache(My.Settings.Meldung_fehlende_Positionsbezeichnung))
                     Text_Position.Select()
