@@ -13,6 +13,7 @@ Namespace Start
 Public Class Form_Waermebruecke_Uebersicht
     Private Font_Bold_Underline As Font = New Font("Arial Black", 10, FontStyle.Underline)
     Private Font_Underline As Font = New Font("Arial", 10, FontStyle.Underline)
+    Private Font_Bold As Font = New Font("Arial", 10, FontStyle.Bold)
 
     '****************************************************************************************************************************
     '**************************************** Definition der Grundeinstellungen *************************************************
@@ -829,7 +830,7 @@ Public Class Form_Waermebruecke_Uebersicht
 
         ' Farbe und Schitt festlegen: Grau
         Dim Farbe As Drawing.Color
-        Dim Font As New Drawing.Font("Arial", 10, FontStyle.Bold)
+        Dim Font As Drawing.Font = Font_Bold
         Farbe = Color.LightGray
 
         item.BackColor = Farbe
@@ -919,7 +920,7 @@ Public Class Form_Waermebruecke_Uebersicht
         ' Farbe und Schitt festlegen: Grau
         Dim Farbe As Drawing.Color
         Dim Farbe_Schrift As Drawing.Color
-        Dim Font As New Drawing.Font("Arial", 10, FontStyle.Bold)
+        Dim Font As Drawing.Font = Font_Bold
         Farbe = Color.Gray
         Farbe_Schrift = Color.White
 
@@ -982,7 +983,7 @@ Public Class Form_Waermebruecke_Uebersicht
         ' Farbe und Schitt festlegen: Grau
         Dim Farbe As Drawing.Color
         Dim Farbe_Schrift As Drawing.Color
-        Dim Font As New Drawing.Font("Arial", 10, FontStyle.Bold)
+        Dim Font As Drawing.Font = Font_Bold
         Farbe = Color.Gray
         Farbe_Schrift = Color.White
 
@@ -1167,7 +1168,7 @@ Public Class Form_Waermebruecke_Uebersicht
 
         ' Farbe und Schitt festlegen: Grau
         Dim Farbe As Drawing.Color
-        Dim Font As New Drawing.Font("Arial", 10, FontStyle.Bold)
+        Dim Font As Drawing.Font = Font_Bold
         Farbe = Color.LightGray
 
         item.BackColor = Farbe
@@ -1271,7 +1272,7 @@ Public Class Form_Waermebruecke_Uebersicht
         ' Farbe und Schitt festlegen: Grau
         Dim Farbe As Drawing.Color
         Dim Farbe_Schrift As Drawing.Color
-        Dim Font As New Drawing.Font("Arial", 10, FontStyle.Bold)
+        Dim Font As Drawing.Font = Font_Bold
         Farbe = Color.Gray
         Farbe_Schrift = Color.White
 
@@ -1347,7 +1348,7 @@ Public Class Form_Waermebruecke_Uebersicht
         ' Farbe und Schitt festlegen: Grau
         Dim Farbe As Drawing.Color
         Dim Farbe_Schrift As Drawing.Color
-        Dim Font As New Drawing.Font("Arial", 10, FontStyle.Bold)
+        Dim Font As Drawing.Font = Font_Bold
         Farbe = Color.Gray
         Farbe_Schrift = Color.White
 
@@ -1455,7 +1456,7 @@ Public Class Form_Waermebruecke_Uebersicht
 
         ' Farbe und Schitt festlegen: Grau
         Dim Farbe As Drawing.Color
-        Dim Font As New Drawing.Font("Arial", 10, FontStyle.Bold)
+        Dim Font As Drawing.Font = Font_Bold
         Farbe = Color.LightGray
 
         item.BackColor = Farbe
@@ -1573,7 +1574,7 @@ Public Class Form_Waermebruecke_Uebersicht
 
         ' Farbe und Schitt festlegen: Grau
         Dim Farbe As Drawing.Color
-        Dim Font As New Drawing.Font("Arial", 10, FontStyle.Bold)
+        Dim Font As Drawing.Font = Font_Bold
         Farbe = Color.LightGray
 
         item.BackColor = Farbe
@@ -1645,7 +1646,7 @@ Public Class Form_Waermebruecke_Uebersicht
         ' Farbe und Schitt festlegen: Grau
         Dim Farbe As Drawing.Color
         Dim Farbe_Schrift As Drawing.Color
-        Dim Font As New Drawing.Font("Arial", 10, FontStyle.Bold)
+        Dim Font As Drawing.Font = Font_Bold
         Farbe = Color.Gray
         Farbe_Schrift = Color.White
 
@@ -1698,7 +1699,7 @@ Public Class Form_Waermebruecke_Uebersicht
         ' Farbe und Schitt festlegen: Grau
         Dim Farbe As Drawing.Color
         Dim Farbe_Schrift As Drawing.Color
-        Dim Font As New Drawing.Font("Arial", 10, FontStyle.Bold)
+        Dim Font As Drawing.Font = Font_Bold
         Farbe = Color.Gray
         Farbe_Schrift = Color.White
 
@@ -2070,7 +2071,7 @@ Public Class Form_Waermebruecke_Uebersicht
             ' ***************************** Zeilen Zählen *******************************************
             ' ***************************************************************************************
             For j = 0 To ListView1.Items.Count - 2
-                If ListView1.Items(j).Selected = True Then
+                If ListView1.Items(j).Selected = True AndAlso ListView1.Items(j + 1).Tag <> "" Then
                     i = 1
                     Do
                         With VB_Waermebruecke(i)
