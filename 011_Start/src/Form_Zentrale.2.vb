@@ -15,7 +15,7 @@ Partial Public Class Form_Zentrale
         MyBase.OnClosing(e)
         ' A nonzero value skips both the prompt and the temp cleanup.
         If Me.Sofortbeenden = 0 Then
-            Dim iAntwort As Single = MsgBox(MySprache(My.Settings.Meldung_Daten_Speichern), MsgBoxStyle.YesNo, MySprache(My.Settings.Beschriftung_Achtung))
+            Dim iAntwort As Single = MsgBox(MySprache(My.Settings.Meldung_Daten_Speichern), MsgBoxStyle.YesNoCancel, MySprache(My.Settings.Beschriftung_Achtung))
             Select Case iAntwort
                 Case 2 'Abbrechen
                     e.Cancel = True
