@@ -35,6 +35,7 @@ Partial Public Class Form_Zentrale
         Dim Frm As Form_Waermebruecke_einlesen = New Form_Waermebruecke_einlesen(0, CStr(0), "")
         'InnenAussen:=0 Für individuelle Bauteil. Wenn InnenAussen 1 bedeutet Innen Aussen bei Auto-angelegten Bauteilen
         Frm.ShowDialog()
+        Frm.Dispose()
         ' After the dialog closes the overview is opened and refilled so the newly read component
         ' appears in the list.
         Aktion_Menu_Bauelemente_Uebersicht()
@@ -107,6 +108,7 @@ Partial Public Class Form_Zentrale
             If System.IO.File.Exists(Datei) Then
                 Dim Form_Handbuch_Einhuelle As Form_PDF = New Form_PDF(Datei)
                 Form_Handbuch_Einhuelle.ShowDialog()
+                Form_Handbuch_Einhuelle.Dispose()
             Else
                 MsgBox(MySprache(My.Settings.Meldung_Handbuch), , MySprache(My.Settings.Beschriftung_Dokumentenfehler))
             End If
