@@ -222,6 +222,7 @@ Module Modul_Berechnen
                                                                         .Gleichwertigkeit.Zuschlag_HT = uValue_derivation * .Laenge
                                                                         .Gleichwertigkeit.Wert_A_B = uValue_derivation
                                                                     Else
+                                                                        .Gleichwertigkeit.Zuschlag_HT = 0
                                                                         .Gleichwertigkeit.Wert_A_B = 0
                                                                     End If
 
@@ -234,6 +235,7 @@ Module Modul_Berechnen
                                                                         .Gleichwertigkeit.Zuschlag_HT = uValue_derivation * .Laenge
                                                                         .Gleichwertigkeit.Wert_A_B = uValue_derivation
                                                                     Else
+                                                                        .Gleichwertigkeit.Zuschlag_HT = 0
                                                                         .Gleichwertigkeit.Wert_A_B = 0
                                                                     End If
 
