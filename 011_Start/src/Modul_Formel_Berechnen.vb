@@ -37,9 +37,9 @@ Namespace Start
                 If ce.IsValid = True Then
                     If IsNumeric(CSng(ce.Evaluate)) Then
                         Dim D As Single = ce.Evaluate
-                        ' Only a positive infinite result counts as division by zero; it is
+                        ' An infinite or undefined result counts as division by zero; it is
                         ' reported and yields 0.
-                        If D <> Double.PositiveInfinity Then
+                        If Not Single.IsInfinity(D) AndAlso Not Single.IsNaN(D) Then
                             Return D
                         Else
                             MsgBox("Ihre Formel enthält eine 'Division durch Null'! [ " & Formel & " ]")
@@ -54,8 +54,8 @@ Namespace Start
                 End If
 
             Catch ex As Exception
-                ' Errors here yield 0 without a message.
-                Return 0.0
+                ' Errors here are passed on to the caller.
+                Throw
             End Try
 
         End Function
