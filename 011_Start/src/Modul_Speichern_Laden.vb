@@ -14,6 +14,7 @@ Partial Module Modul_Speichern_Laden
         '======================================================
         '
         '======================================================
+        Dim Doc As XmlTextWriter = Nothing
         Try
             '
             Dim Datei_Temp As String
@@ -24,7 +25,6 @@ Partial Module Modul_Speichern_Laden
             ' >> Dokument erstellen
             '===================================================================
             '
-            Dim Doc As XmlTextWriter
             ' Encoding.Default is the system ANSI code page. WriteStartDocument writes its name
             ' into the XML declaration, so the reader decodes with the same code page.
             Doc = New XmlTextWriter(Datei_Temp, System.Text.Encoding.Default)
@@ -658,6 +658,8 @@ Partial Module Modul_Speichern_Laden
                 Case Else
                     MsgBox(MySprache(My.Settings.Meldung_Fehler) & vbNewLine & vbNewLine & "Fehlernummer: " & Err.Number & vbNewLine & Err.Description & vbNewLine & ex.StackTrace, vbCritical, "Fehler")
             End Select
+        Finally
+            If Doc IsNot Nothing Then Doc.Close()
         End Try
     End Sub
 
@@ -830,11 +832,12 @@ Partial Module Modul_Speichern_Laden
         NodeText = ""
         NodeName = ""
         Gruppe = ""
+        Dim XML As XmlReader = Nothing
         '
         Try
             ' A file containing a DOCTYPE makes Read throw, and it ends in the Catch below. Values
             ' already passed to Datensatz_Lesen before an error stay applied.
-            Dim XML As XmlReader = New XmlTextReader(Datei) With {.DtdProcessing = DtdProcessing.Prohibit, .XmlResolver = Nothing}
+            XML = New XmlTextReader(Datei) With {.DtdProcessing = DtdProcessing.Prohibit, .XmlResolver = Nothing}
 
             With XML
                 While .Read()
@@ -902,6 +905,8 @@ Partial Module Modul_Speichern_Laden
             End With
         Catch ex As Exception
             MsgBox(MySprache(My.Settings.Meldung_Fehler) & vbNewLine & vbNewLine & "Fehlernummer: " & Err.Number & vbNewLine & Err.Description & vbNewLine & ex.StackTrace, vbCritical, "Fehler")
+        Finally
+            If XML IsNot Nothing Then XML.Close()
         End Try
     End Sub
 
