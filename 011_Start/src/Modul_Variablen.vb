@@ -805,6 +805,8 @@ Module Modul_Variablen
                 .Variante_3 = True
                 .Variante_4 = True
                 .Fehler = False
+                .Berechnung_Verlust = 0
+                .Bilddatei = 0
 
                 'Das Ausfüllen der unterstehenden "Generellen Daten" ist erst mal uninteressant
                 .Generell.PositionNum = ""
@@ -854,6 +856,7 @@ Module Modul_Variablen
                     .Randbedingung = 0
                     .Gleichwertigkeit = ""
                     .Zuschlag_HT = 0
+                    .Wert_A_B = 0
                 End With
 
 
@@ -1034,7 +1037,7 @@ Module Modul_Variablen
                         .ValueU = 0
                     End With
                 Next
-                For j = 0 To 9
+                For j = 0 To 10
                     With .Katalog_MaterialList(j)
                         .GUID = ""
                         .Name = ""
