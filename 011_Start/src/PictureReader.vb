@@ -41,10 +41,13 @@ Class PictureReader
                         If bmpLength > 0 Then
                             Using ms As New System.IO.MemoryStream
                                 ms.Write(bytes, 0, bmpLength)
+                                ms.Position = 0
                                 ' Scaling draws into a new bitmap while the stream is still open,
                                 ' so the result stays usable after the stream is disposed.
                                 ' Scale_Import 15 gives factor 1.5.
-                                Bild = Scale_Bitmap(TryCast(Image.FromStream(ms), Bitmap), VB_Version.Scale_Import / 10)
+                                Using src As Image = Image.FromStream(ms)
+                                    Bild = Scale_Bitmap(TryCast(src, Bitmap), VB_Version.Scale_Import / 10)
+                                End Using
                                 picDataList.Add(New PictureData(name, Bild))
                             End Using
                         End If
