@@ -27,15 +27,15 @@ Class PsiThermItem
     Private Me_Abschnitt_Beiblatt_2_Nummer As String = ""
     Private Me_Abschnitt_Beiblatt_2_Text As String = ""
     ''' <summary>
-    ''' These 32x32 placeholders are replaced in both constructors by the passed Bitmaps. A caller
+    ''' These fields are set in both constructors from the passed Bitmaps. A caller
     ''' passing Nothing leaves the picture property Nothing.
     ''' </summary>
-    Private Me_pictureBoundary As New Bitmap(32, 32)
-    Private Me_pictureGradient As New Bitmap(32, 32)
-    Private Me_pictureHatched As New Bitmap(32, 32)
-    Private Me_pictureHeatFlow As New Bitmap(32, 32)
-    Private Me_pictureIsotherm As New Bitmap(32, 32)
-    Private Me_pictureTemTable As New Bitmap(32, 32)
+    Private Me_pictureBoundary As Bitmap
+    Private Me_pictureGradient As Bitmap
+    Private Me_pictureHatched As Bitmap
+    Private Me_pictureHeatFlow As Bitmap
+    Private Me_pictureIsotherm As Bitmap
+    Private Me_pictureTemTable As Bitmap
     ''' <summary>
     ''' PDF, Gleichwertigkeit, Referenz and Kategorie are set only by the first constructor. Items
     ''' built with the GWN constructor keep their initial values until a setter is used.
