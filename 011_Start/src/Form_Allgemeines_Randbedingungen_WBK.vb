@@ -179,13 +179,13 @@ Public Class Form_Allgemeines_Randbedingungen_WBK
                     Case 17, 18, 19
                         ' These editions store the choice in Gleichwertigkeit_Art and always zero
                         ' both expression fields.
-                        .Gleichwertigkeit_Art = VB6.GetItemData(Combo_Was_Ausdruck, Combo_Was_Ausdruck.SelectedIndex)
+                        If Combo_Was_Ausdruck.SelectedIndex >= 0 Then .Gleichwertigkeit_Art = VB6.GetItemData(Combo_Was_Ausdruck, Combo_Was_Ausdruck.SelectedIndex)
                         .Ausdruck_Was = 0
                         .Ausdruck_Wie = 0
 
                     Case Else
-                        .Ausdruck_Was = VB6.GetItemData(Combo_Was_Ausdruck, Combo_Was_Ausdruck.SelectedIndex)
-                        .Ausdruck_Wie = VB6.GetItemData(Combo_Wie_Ausdruck, Combo_Wie_Ausdruck.SelectedIndex)
+                        If Combo_Was_Ausdruck.SelectedIndex >= 0 Then .Ausdruck_Was = VB6.GetItemData(Combo_Was_Ausdruck, Combo_Was_Ausdruck.SelectedIndex)
+                        If Combo_Wie_Ausdruck.SelectedIndex >= 0 Then .Ausdruck_Wie = VB6.GetItemData(Combo_Wie_Ausdruck, Combo_Wie_Ausdruck.SelectedIndex)
 
                 End Select
 
@@ -193,7 +193,7 @@ Public Class Form_Allgemeines_Randbedingungen_WBK
                 ' area to 0 to 100000 with two decimals.
                 .Umfassungsflaeche = CSng(Text_Umfassungsflaeche.Text)
                 .Varianten_Aktiv = Check_Varianten_Aktiv.Value
-                .Varianten_Anzahl = VB6.GetItemData(Auswahl_Varianten_Anzahl, Auswahl_Varianten_Anzahl.SelectedIndex)
+                If Auswahl_Varianten_Anzahl.SelectedIndex >= 0 Then .Varianten_Anzahl = VB6.GetItemData(Auswahl_Varianten_Anzahl, Auswahl_Varianten_Anzahl.SelectedIndex)
 
             End With
 
