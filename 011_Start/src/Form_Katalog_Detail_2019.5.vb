@@ -209,12 +209,18 @@ Partial Public Class Form_Katalog_Detail_2019
     '****************************************************************************************************
 
     Private Sub Bilder_Laden()
+        Dim Alt_Bild_1 As Drawing.Image = UltraPictureBox1.Image
+        Dim Alt_Bild_2 As Drawing.Image = UltraPictureBox2.Image
+        Dim Alt_Bild_3 As Drawing.Image = UltraPictureBox3.Image
 
         ' All three pictures come from the same catalogue folder of the current thermal bridge, as
         ' Bild-1 to Bild-3.gif.
         UltraPictureBox1.Image = System.Drawing.Bitmap.FromFile(My.Application.Info.DirectoryPath & "/Katalog2019/DIN/" & VB_Waermebruecke(Form_Guid_Nr).Katalog.Verzeichnis & "/Bild-1.gif")
         UltraPictureBox2.Image = System.Drawing.Bitmap.FromFile(My.Application.Info.DirectoryPath & "/Katalog2019/DIN/" & VB_Waermebruecke(Form_Guid_Nr).Katalog.Verzeichnis & "/Bild-2.gif")
         UltraPictureBox3.Image = System.Drawing.Bitmap.FromFile(My.Application.Info.DirectoryPath & "/Katalog2019/DIN/" & VB_Waermebruecke(Form_Guid_Nr).Katalog.Verzeichnis & "/Bild-3.gif")
+        If Alt_Bild_1 IsNot Nothing Then Alt_Bild_1.Dispose()
+        If Alt_Bild_2 IsNot Nothing Then Alt_Bild_2.Dispose()
+        If Alt_Bild_3 IsNot Nothing Then Alt_Bild_3.Dispose()
 
     End Sub
 
