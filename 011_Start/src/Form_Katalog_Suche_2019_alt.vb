@@ -824,8 +824,9 @@ Public Class Form_Katalog_Suche_2019_alt
             Dim PDF_Name As String = My.Application.Info.DirectoryPath & "\Katalog2019\DIN\" & VB_Verzeichnis_WB & "\" & VB_Verzeichnis_WB & ".pdf"
 
             If System.IO.File.Exists(PDF_Name) Then
-                Dim FormT As New Form_PDF(PDF_Name)
-                FormT.ShowDialog()
+                Using FormT As New Form_PDF(PDF_Name)
+                    FormT.ShowDialog()
+                End Using
             Else
                 MsgBox(MySprache(My.Settings.Meldung_PDF_nicht_gefunden), , MySprache(My.Settings.Beschriftung_Dokumentenfehler))
             End If
