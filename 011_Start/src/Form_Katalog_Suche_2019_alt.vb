@@ -518,7 +518,7 @@ Public Class Form_Katalog_Suche_2019_alt
     ''' </summary>
     Sub Nav_XML_Laden()
         ' XML-Dateien lesen
-        Dim reader As XmlReader
+        Dim reader As XmlReader = Nothing
 
         Try
 
@@ -605,6 +605,7 @@ Public Class Form_Katalog_Suche_2019_alt
             Next
 
         Catch ex As Exception
+            If reader IsNot Nothing Then reader.Close()
             MsgBox(ex.Message & " / " & vbCr & ex.StackTrace)
         End Try
 
