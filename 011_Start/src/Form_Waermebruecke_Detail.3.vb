@@ -538,6 +538,7 @@ Partial Public Class Form_Waermebruecke_Detail
                     ' find the entry.
                     Dim openform1 As New Form_Waermebruecke_UWert_Detail(Form_Guid, OpenGuid)
                     openform1.ShowDialog()
+                    openform1.Dispose()
                 End If
             Next
 
@@ -622,6 +623,7 @@ Partial Public Class Form_Waermebruecke_Detail
 
                     Dim openform1 As New Form_Waermebruecke_Material_Detail(Form_Guid, OpenGuid)
                     openform1.ShowDialog()
+                    openform1.Dispose()
                 End If
             Next
 
