@@ -186,6 +186,22 @@ Public Class DruckTests
         Directory.Delete(Ordner, True)
     End Sub
 
+    ''' <summary>With psi and f-RSI both printed (Ausdruck_Was 2), an attached PDF bridge gets one page, not one in each
+    ''' part.</summary>
+    <Fact>
+    Public Sub Ein_PDF_Anhang_steht_bei_Psi_und_fRSI_nur_einmal_im_Ausdruck()
+        Dim Ordner As String = Path.Combine(Path.GetTempPath(), "Start.DruckTests-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Ordner)
+        Dim Datei As String = Path.Combine(Ordner, "Projekt.wbp")
+        File.WriteAllText(Datei, "<?xml version=""1.0"" encoding=""utf-8""?><Projekt><Allgemein><AG-001>Testhaus</AG-001></Allgemein><Randbedingungen><RB-003>2</RB-003></Randbedingungen>" &
+            "<Waermebruecke Nr=""1""><WB-001>" & Guid.NewGuid().ToString() & "</WB-001><WB-002>Anlage</WB-002><WB-003>True</WB-003><WB-004>PDF</WB-004><WB-006>WB-1</WB-006></Waermebruecke></Projekt>")
+        Projekt_laden(Datei, Ordner)
+        Version_aendern("HerstellerNummer", 11)
+        Dim Druck = Drucken("WB")
+        Assert.Equal(1, CType(Feld(Druck, "Datei_Ausgabe"), String()).Count(Function(A) A IsNot Nothing AndAlso A.Contains("Druck_Waermebruecke_PDF_")))
+        Directory.Delete(Ordner, True)
+    End Sub
+
     ''' <summary>A report typed in the editor and kept on leaving it is packed with the saved project, opens again
     ''' from the reloaded one and is the printout's last page.</summary>
     <Fact>
