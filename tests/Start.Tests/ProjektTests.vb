@@ -214,6 +214,26 @@ Public Class ProjektTests
     End Sub
 
     <Fact>
+    Public Sub Firmendaten_werden_ohne_gewaehltes_Dezimaltrennzeichen_gespeichert()
+        Temp_Ordner()
+        Dim Version = Variable("VB_Version")
+        Dim Box As ValueType = Version.GetValue(Nothing)
+        ' A stored separator that no list entry carries: the dialog opens with none chosen.
+        Setze(Box, "Decimaltrennzeichen", 7)
+        Version.SetValue(Nothing, Box)
+        Using Firmendaten As New Start.Form_Allgemeines_Firmendaten()
+            Firmendaten.Show()
+            For Each Name In {"Text_Name_1", "Text_Name_2", "Text_Strasse", "Text_PLZ", "Text_Ort"}
+                Firmendaten.Controls.Find(Name, True)(0).Text = "Muster"
+            Next
+            Dim OK = CType(Firmendaten.Controls.Find("Button_OK", True)(0), Button)
+            Assert.Equal(0, Meldungen(Sub() OK.PerformClick()))
+        End Using
+        Assert.Contains("Name_1=Muster", File.ReadAllLines(Path.Combine(Ordner, "Start", "Start.ini")))
+        Directory.Delete(Ordner, True)
+    End Sub
+
+    <Fact>
     Public Sub Loeschen_und_Verschieben_halten_die_Liste_stimmig()
         Temp_Ordner()
         Brueckenliste("1", "2", "3")
