@@ -234,6 +234,24 @@ Public Class ProjektTests
     End Sub
 
     <Fact>
+    Public Sub Eine_Berechnung_hinter_Platz_200_wird_geloescht()
+        Temp_Ordner()
+        For Nr = 1 To 201
+            Eintrag("VB_Berechnungen", Nr, "GUID", "b" & Nr, "Aktiv", True, "Variable", "V" & Nr, "Formel", "1")
+        Next
+        Using Uebersicht As New Start.Form_Berechnungen_Uebersicht()
+            Dim Liste As ListView = Uebersicht.GetType().GetProperty("ListView1", Alle).GetValue(Uebersicht)
+            Assert.Equal(0, Meldungen(Sub() Uebersicht.ListView_Berechnungen_fuellen()))
+            Liste.Items(200).Selected = True
+            Uebersicht.GetType().GetMethod("Menu_Loeschen_Click", Alle).Invoke(Uebersicht, {Nothing, EventArgs.Empty})
+            Assert.Equal(200, Liste.Items.Count)
+        End Using
+        Assert.Equal("", Wert("VB_Berechnungen", 201, "GUID"))
+        Assert.Equal("b200", Wert("VB_Berechnungen", 200, "GUID"))
+        Directory.Delete(Ordner, True)
+    End Sub
+
+    <Fact>
     Public Sub Loeschen_und_Verschieben_halten_die_Liste_stimmig()
         Temp_Ordner()
         Brueckenliste("1", "2", "3")
