@@ -371,7 +371,7 @@ namespace Brivelin.PlugIns.PsiTherm
 					}
 				}
 			}
-			catch { }		
+			catch(Exception e) { Logging.Log(null,e.StackTrace,LoggingType.Error);}	
 		}
 
 		
