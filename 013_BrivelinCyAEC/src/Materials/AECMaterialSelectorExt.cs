@@ -286,8 +286,11 @@ namespace Brivelin.CyAEC.Materials
         {
             // Both views are rebuilt only after OK, because the database may have changed
             // categories and names.
-            if (new EditMaterialDatabaseDialog().ShowDialog(Brivelin.CyCore.Application.MDIWindow) != DialogResult.OK)
-                return;
+            using (EditMaterialDatabaseDialog dialog = new EditMaterialDatabaseDialog())
+            {
+                if (dialog.ShowDialog(Brivelin.CyCore.Application.MDIWindow) != DialogResult.OK)
+                    return;
+            }
             this.RefreshMaterialTree();
             this.RefreshMaterialListBox();
         }
