@@ -1197,6 +1197,11 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix
 						}
 						else
 						{
+							if (e.RowIndex >= psiData.L2dUValueList.Count)
+							{
+								aRow.Cells[e.ColumnIndex].Value = cpSeparatorLenExpr;
+								return;
+							}
 							switch (e.ColumnIndex)
 							{
 								case 2: // Len
