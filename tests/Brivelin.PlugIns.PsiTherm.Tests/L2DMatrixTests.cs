@@ -55,6 +55,14 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
         }
 
         [Fact]
+        public void FlowsThatBalanceBetweenTwoRoomsAreStillHeatFlows()
+        {
+            // The flow 0.4 leaves the one room (stored negative) and enters the other.
+            Assert.False(Rooms(new[] { -0.4 }, new[] { 0.4 }).IsEmptyHeatflow);
+            Assert.True(Rooms(new[] { 0.0 }, new[] { 0.0 }).IsEmptyHeatflow);
+        }
+
+        [Fact]
         public void AMatrixSavedWithFewerThanFourPsiEntriesReadsBackWithFourEmptyOnes()
         {
             L2DRoomMatrix matrix = Rooms(new[] { -0.5, 0.1 });
