@@ -454,5 +454,27 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             Assert.Equal(25.0 / 2.37, double.Parse(flow.InnerText, System.Globalization.CultureInfo.InvariantCulture), 2);
             Assert.True(new System.IO.FileInfo(file + ".imgRes").Length > 0);
         }
+
+        // Writing the report over an older, longer pictures file leaves no stale bytes behind its pictures.
+        [Fact]
+        public void XmlReportRewritesALongerPicturesFile()
+        {
+            IView view;
+            PsiDetailElement detail = Wall(out view);
+            string file = Path.Combine(Path.GetTempPath(), "PsiThermReportRewriteTest.xml");
+            File.WriteAllBytes(file + ".imgRes", new byte[1 << 20]);
+            Assert.True(new global::PsiMain.Printout.WriteXmlOutput(detail.Document).TransferToXmlFile(file));
+
+            using (BinaryReader reader = new BinaryReader(File.OpenRead(file + ".imgRes")))
+            {
+                int count = reader.ReadInt32();
+                for (int i = 0; i < count; i++)
+                {
+                    reader.ReadString();
+                    reader.BaseStream.Seek(reader.ReadInt32(), SeekOrigin.Current);
+                }
+                Assert.Equal(reader.BaseStream.Length, reader.BaseStream.Position);
+            }
+        }
     }
 }
