@@ -349,12 +349,13 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
                     v2dSuperPoly.SuperProps = this.SuperProps;
                     v2dSuperPoly.Fill2Dprops = this.Props2D;
 
-                    // Any failure while building the V2D object is swallowed, and the element is
+                    // Any failure while building the V2D object is logged, and the element is
                     // then not drawn in this view.
                     viewMan.InsertV2DObject(this, v2dSuperPoly);
                 }
-                catch
+                catch (Exception exc)
                 {
+                    Logging.Log(this, exc.StackTrace, LoggingType.Debug);
                 }
             }
         }
