@@ -430,13 +430,13 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Text
 			{
 				double fixedTemp = Math.Round( tempLabelProps.Temperature, 2 );
 				textProps.Text = fixedTemp.ToString();
-				textProps.Text += "General.MeasurementUnitC";
+				textProps.Text += ResourceHelper.GetString( "General.MeasurementUnitC" );
 				return;
 			}
 
 			// If the parent is not a PsiDetailElement or no temperature is found under the point,
 			// the text falls back to this string and Temperature keeps its previous value.
-			string temperatureString = "General.NotAssigned";
+			string temperatureString = ResourceHelper.GetString( "General.NotAssigned" );
 
 			PsiDetailElement parentDetail = parentObject as PsiDetailElement;
 			if( parentDetail != null )
@@ -449,7 +449,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Text
 					tempLabelProps.Temperature = temp;
 					temp = Math.Round( temp, 2 );
 					temperatureString = temp.ToString();
-					temperatureString += "General.MeasurementUnitC";
+					temperatureString += ResourceHelper.GetString( "General.MeasurementUnitC" );
 				}
 			}
 
