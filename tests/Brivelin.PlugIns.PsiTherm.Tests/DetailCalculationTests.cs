@@ -281,6 +281,23 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             Assert.Equal(20.0, detail.Mesh.Boundaries.Max(line => line.M), 6);
         }
 
+        // A zone moved by a plain translation keeps the order of its outline, as its bound polys do (the outline was
+        // reversed for any matrix, not only for a mirror).
+        [Fact]
+        public void TranslatedZoneKeepsItsOutlineOrder()
+        {
+            IView view;
+            PsiDetailElement detail = Detail(out view);
+            Zone(detail, Poly(0, 0, 0.2, 0, 0.2, 1, 0, 1), 1.0);
+            SuperElementPoly zone = (SuperElementPoly)detail.LastObject;
+            Vector3 second = new Vector3(zone.Polygon.Points[1]);
+
+            zone.Transform(Matrix4.Translation(1, 0, 0), false);
+
+            Assert.Equal(second.x + 1, zone.Polygon.Points[1].x, 6);
+            Assert.Equal(second.y, zone.Polygon.Points[1].y, 6);
+        }
+
         static T Find<T>(System.Windows.Forms.Control parent) where T : System.Windows.Forms.Control
         {
             foreach (System.Windows.Forms.Control child in parent.Controls)
