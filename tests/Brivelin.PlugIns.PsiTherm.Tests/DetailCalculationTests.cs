@@ -298,6 +298,22 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             Assert.Equal(second.y, zone.Polygon.Points[1].y, 6);
         }
 
+        // A U-value section through the wall finds its two layers; one beside the wall crosses no material and gives no
+        // U-value (its layers were cleared and a U-value was calculated from none).
+        [Fact]
+        public void SectionBesideTheWallGivesNoUValue()
+        {
+            IView view;
+            PsiDetailElement detail = Wall(out view);
+            UValueSectionProperties props = new UValueSectionProperties(typeof(UValueSectionElement), 0);
+            UValueSectionElement through = new UValueSectionElement(detail.Document, true, new Vector3(-0.1, 0.5, 0), new Vector3(0.4, 0.5, 0), props);
+            through.Calc(view.ViewMap.ViewFoil.BaseObjectList, through.UValProps);
+            Assert.Equal(2, through.UValProps.LayerList.Count);
+
+            UValueSectionElement beside = new UValueSectionElement(detail.Document, true, new Vector3(0.5, 0.5, 0), new Vector3(1.0, 0.5, 0), props);
+            Assert.False(beside.Calc(view.ViewMap.ViewFoil.BaseObjectList, beside.UValProps));
+        }
+
         static T Find<T>(System.Windows.Forms.Control parent) where T : System.Windows.Forms.Control
         {
             foreach (System.Windows.Forms.Control child in parent.Controls)
