@@ -314,6 +314,19 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             Assert.False(beside.Calc(view.ViewMap.ViewFoil.BaseObjectList, beside.UValProps));
         }
 
+        // A section arrow longer than its head ends at its length; with the defaults its tail starts 0.04 before the
+        // section (the tip lay that offset beyond the section's end as well).
+        [Fact]
+        public void SectionArrowEndsAtItsLength()
+        {
+            UValueSectionProperties props = new UValueSectionProperties(typeof(UValueSectionElement), 0);
+            Poly2 arrow = props.GetArrowPolyLocationZero(0.5);
+
+            Assert.Equal(0.5, arrow.Points[3].x, 6);
+            Assert.Equal(0.0, arrow.Points[3].y, 6);
+            Assert.Equal(-0.04, arrow.Points[0].x, 6);
+        }
+
         static T Find<T>(System.Windows.Forms.Control parent) where T : System.Windows.Forms.Control
         {
             foreach (System.Windows.Forms.Control child in parent.Controls)
