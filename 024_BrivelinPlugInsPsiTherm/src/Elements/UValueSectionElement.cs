@@ -231,6 +231,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         {
             startPoint.Transform(matrix);
             endPoint.Transform(matrix);
+            ConstructSolidGeometry();
         }
 
         // Copy the cross section element to 2D super element rep
