@@ -636,7 +636,7 @@ namespace Brivelin.CyCore.Editing.AssignProperties
 
 		public override void SetStatusbarText()
 		{
-			Brivelin.CyCore.Application.StatusbarText = String.Format("CyCore_History_SingleObjLocator_StatusInfo", Brivelin.PrilaZo.ResourceHelper.GetString("CyCore_Locator_Cursor"), Brivelin.PrilaZo.ResourceHelper.GetString("CyCore_Locator_LMBinfo"));
+			Brivelin.CyCore.Application.StatusbarText = String.Format(Brivelin.PrilaZo.ResourceHelper.GetString("CyCore_History_SingleObjLocator_StatusInfo"), Brivelin.PrilaZo.ResourceHelper.GetString("CyCore_Locator_Cursor"), Brivelin.PrilaZo.ResourceHelper.GetString("CyCore_Locator_LMBinfo"));
 		}
 
 		public override void OnActivate()
