@@ -84,8 +84,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 
 			bool viewSpecific = false; 
 
-			// startViewMap is read here before the viewMap argument is assigned to it further
-			// down, so at this point it holds whatever the base constructor set.
+			this.startViewMap = viewMap;
+
 			if (this.startViewMap.ViewMan  is Brivelin.CyCore.ViewMan2D)
 			{
 				viewSpecific = ((Brivelin.CyCore.ViewMan2D)this.startViewMap.ViewMan).PrefersViewSpecific;
@@ -108,11 +108,6 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 			{
 				createcursor();
 			}
-
-
-			// Assigned last, so the lookups above use the start view known to the base class, and
-			// later calls use the view passed in.
-			this.startViewMap = viewMap;
 
 		}
 
