@@ -1180,12 +1180,13 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
 					v2dPoly.HeatSourceProps= this.HeatSourceProps;
 					v2dPoly.Fill2Dprops    = this.Props2D;
 
-					// Any exception while building or inserting the object is swallowed, so the
+					// Any exception while building or inserting the object is logged, and the
 					// element is then simply not shown in that view.
 					viewMan.InsertV2DObject(this, v2dPoly);
 				}
-				catch
+				catch (Exception e)
 				{
+					Logging.Log(this, e.StackTrace, LoggingType.Debug);
 				}
 			}
 		}

@@ -270,7 +270,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
 		internal static void InsertBoundPolys(ISuperElement element, ViewMan2D viewMan, LineProperties lineProps, FillProperties fillProps, V2DObjectBehaviorFlags behavior) {
 			try {
 				// One view object per bound poly, so each connection piece can be drawn and picked
-				// separately. Any exception skips the remaining polys without notice.
+				// separately. Any exception is logged and skips the remaining polys.
 				foreach (var poly in element.BoundPolys) {
 					V2DSuperElementPoly bPoly = new V2DSuperElementPoly(poly, fillProps, lineProps, behavior, ((BaseObject)element).DrawingPriority);
                     bPoly.SuperProps = element.SuperProps;
@@ -278,7 +278,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
 					// Insert / Update polygon from superelement
 					viewMan.InsertV2DObject(element as BaseObject, bPoly);
 				}
-			}catch {
+			}catch (Exception ex) {
+				Logging.Log(null, ex.StackTrace, LoggingType.Debug);
 			}
 		}
         internal static void InsertMaterialIndexText(ISuperElement element, ViewMan2D viewMan)
@@ -409,7 +410,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.SuperElements
 				// Insert / Update polygon from superelement
 				viewMan.InsertV2DObject(this, bPoly);
 
-			}catch {
+			}catch (Exception ex) {
+				Logging.Log(this, ex.StackTrace, LoggingType.Debug);
 			}
         }
         
