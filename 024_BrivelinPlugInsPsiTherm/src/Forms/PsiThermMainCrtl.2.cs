@@ -897,7 +897,7 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 {
 
                     PsiDetailProperties psiDetailProps = GetPsiDetailProperties();
-                    PsiClimaticConditions climDlg = new PsiClimaticConditions(psiDetailProps);
+                    using (PsiClimaticConditions climDlg = new PsiClimaticConditions(psiDetailProps))
                     if (climDlg.ShowDialog() == DialogResult.OK)
                     {
                         // Only the two climatic temperatures and the delta value are copied back
