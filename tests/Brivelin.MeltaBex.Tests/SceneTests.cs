@@ -72,6 +72,36 @@ namespace Brivelin.MeltaBex.Tests
         }
 
         [Fact]
+        public void TexturedMaterialKeepsItsTextureThroughCyg()
+        {
+            string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".cyg");
+            // The texture factory's name comes from the hidden-string table too.
+            ITexture tex = SceneManager.CreateTexture("#17686");
+            tex.CreateNew(4, 4);
+            tex.Name = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".png");
+            try
+            {
+                Assert.True(SceneManager.WriteTexture(tex, tex.Name));
+                IGroupNode group = (IGroupNode)SceneManager.CreateSceneNode("GroupNode");
+                IGeometryNode box = NewBox();
+                IMaterial mat = SceneManager.CreateMaterial(SceneManager.DefaultMaterial.Factory.Name);
+                mat.BaseTexture = tex;
+                box.Material = mat;
+                group.AddChild(box);
+
+                Assert.True(((ISceneNodeWriter)new CYGObjectWriter()).Write(group, path));
+                ISceneNode loaded = Load(path);
+                IGeometryNode geo = loaded as IGeometryNode ?? (IGeometryNode)loaded.GetChild(0);
+                Assert.NotNull(geo.Material.BaseTexture);
+            }
+            finally
+            {
+                File.Delete(tex.Name);
+                File.Delete(path);
+            }
+        }
+
+        [Fact]
         public void CorruptCygFileTakesTheLoadersErrorPath()
         {
             string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".cyg");
