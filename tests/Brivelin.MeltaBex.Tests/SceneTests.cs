@@ -134,6 +134,20 @@ namespace Brivelin.MeltaBex.Tests
         }
 
         [Fact]
+        public void OrthographicPickRayPointsTowardTheTarget()
+        {
+            IRenderer renderer = SceneManager.CreateRenderer("CyRenderingVRay");
+            renderer.Resize(100, 100);
+            ICameraNode camera = SceneManager.CreateCameraNode();
+            camera.Target = new Vector3(0, 0, 0);
+            camera.Position = new Vector3(0, 6, 0);
+            camera.Ortho = true;
+
+            Ray ray = renderer.GetRay(50, 50, camera);
+            Assert.True(ray.direction.y < 0);
+        }
+
+        [Fact]
         public void LShapedPolygonTessellatesIntoTrianglesCoveringItsArea()
         {
             IGeometryNode node = (IGeometryNode)SceneManager.CreateSceneNode("BallNode");
