@@ -148,6 +148,18 @@ namespace Brivelin.MeltaBex.Tests
         }
 
         [Fact]
+        public void ReferenceSetToAReferenceOfItsOwnTargetKeepsTheTarget()
+        {
+            IGeometryNode box = NewBox();
+            ISceneNodeReference outer = SceneManager.CreateSceneNodeReference(box);
+            ISceneNodeReference inner = SceneManager.CreateSceneNodeReference(box);
+
+            outer.ReferencedNode = inner;
+            Assert.Same(box, outer.ReferencedNode);
+            Assert.Same(box, SceneManager.FindSceneNode(box.GUID));
+        }
+
+        [Fact]
         public void LShapedPolygonTessellatesIntoTrianglesCoveringItsArea()
         {
             IGeometryNode node = (IGeometryNode)SceneManager.CreateSceneNode("BallNode");
