@@ -108,20 +108,20 @@ namespace Brivelin.MeltaBex.Files
                     // The web request times out after 2000 milliseconds.
                     tmpWR.Timeout = 2000; //2 seconds
                     //
-                    WebResponse tmpWP = tmpWR.GetResponse();
-                    sm = new MemoryStream(); // required to set a position
-
-                    //
-                    Stream stmBuffer = tmpWP.GetResponseStream();
-                    //
-                    byte[] bufferedData = new byte[4096];
-                    int readBytes = 0;
-                    do
+                    using (WebResponse tmpWP = tmpWR.GetResponse())
+                    using (Stream stmBuffer = tmpWP.GetResponseStream())
                     {
-                        // Copies in blocks of 4096 bytes until Read returns 0.
-                        readBytes = stmBuffer.Read(bufferedData, 0, 4096);
-                        sm.Write(bufferedData, 0, readBytes);
-                    } while (readBytes > 0);
+                        sm = new MemoryStream(); // required to set a position
+                        //
+                        byte[] bufferedData = new byte[4096];
+                        int readBytes = 0;
+                        do
+                        {
+                            // Copies in blocks of 4096 bytes until Read returns 0.
+                            readBytes = stmBuffer.Read(bufferedData, 0, 4096);
+                            sm.Write(bufferedData, 0, readBytes);
+                        } while (readBytes > 0);
+                    }
                     //
                     long pos = sm.Seek(0, SeekOrigin.Begin);
                 }
