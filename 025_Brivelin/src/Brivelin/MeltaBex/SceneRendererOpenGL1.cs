@@ -602,9 +602,9 @@ namespace Brivelin.MeltaBex
 				Gl.glBegin(Gl.GL_TRIANGLE_FAN);
 				Gl.glVertex4d(m.x, m.y, m.z, m.w);
 
-				// The circle has radius/2 segments. A radius below 2 gives zero steps and divides
-				// by zero in the angle.
-				int steps = SnapPointRadius / 2;
+				// The circle has radius/2 segments, at least three, so a radius below 2 still gives
+				// a valid angle step.
+				int steps = Math.Max(SnapPointRadius / 2, 3);
 
 				// The loop runs to steps inclusive, so the fan closes back on its first rim
 				// vertex.
@@ -706,7 +706,7 @@ namespace Brivelin.MeltaBex
 			
 			double Delta = 1.0 / this.Height * this.SnapPointRadius;
 			
-			int steps = this.SnapPointRadius / 2;
+			int steps = Math.Max(this.SnapPointRadius / 2, 3);
 
 			Matrix4 cm = this.L();
 			Matrix4 pm = this.ProjectionMatrix;
