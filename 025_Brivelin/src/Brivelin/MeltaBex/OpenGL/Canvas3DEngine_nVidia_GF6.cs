@@ -324,9 +324,9 @@ namespace Brivelin.MeltaBex.OpenGL
 			double PixelSize = 1.0 / Height * SnapPointRadius;
 			// X is scaled by Height/Width so that markers stay round on non-square viewports.
 			double PixelSizeY = PixelSize * ((double)Height / (double)Width);
-			// The fan uses SnapPointRadius/2 segments. A radius below 2 gives zero segments, and
-			// the angle step then divides by zero.
-			int iRadiusHalf = (int)(SnapPointRadius / 2);
+			// The fan uses SnapPointRadius/2 segments, at least three, so a radius below 2 still
+			// gives a valid angle step.
+			int iRadiusHalf = Math.Max((int)(SnapPointRadius / 2), 3);
 			int ns = 0;
 			bool ss = false;
 			foreach(Vector4 s in ix) {
