@@ -329,12 +329,6 @@ namespace Brivelin.MeltaBex
 					{
 						IMaterial material = dl.Material;
 						
-						if (material != null && material.HasTransparency)
-						{
-							if (material.Transparency > 0.25)
-								return;
-						}
-						
 						if (material == null)
 							material = SceneManager.DefaultMaterial;
 						
@@ -347,6 +341,12 @@ namespace Brivelin.MeltaBex
 							material = SceneManager.TransparentMaterial;
 						else if (node.IsHighlighted)
 							material = SceneManager.HighlightMaterial;
+						
+						if (material.HasTransparency)
+						{
+							if (material.Transparency > 0.25)
+								return;
+						}
 						
 						RenderDisplayList(dl);
 					}
