@@ -171,5 +171,21 @@ namespace Brivelin.MeltaBex.Tests
             Assert.Equal(4, node.DisplayList.FaceCount);
             Assert.Equal(3.0, Area(node.DisplayList), 6);
         }
+
+        [Fact]
+        public void TwoPointPolygonDoesNotLeakIntoTheNextFace()
+        {
+            IGeometryNode node = (IGeometryNode)SceneManager.CreateSceneNode("BallNode");
+            node.AddVertex(5, 5, 0, 0, 0, 1, 0, 0);
+            node.AddVertex(6, 5, 0, 0, 0, 1, 0, 0);
+            node.AddFace();
+            double[,] l = { { 0, 0 }, { 2, 0 }, { 2, 1 }, { 1, 1 }, { 1, 2 }, { 0, 2 } };
+            for (int i = 0; i < 6; i++)
+                node.AddVertex(l[i, 0], l[i, 1], 0, 0, 0, 1, 0, 0);
+            node.AddFace();
+
+            Assert.Equal(4, node.DisplayList.FaceCount);
+            Assert.Equal(3.0, Area(node.DisplayList), 6);
+        }
     }
 }
