@@ -1,9 +1,11 @@
 using System;
 using System.IO;
 using Brivelin.CyMath;
+using Brivelin.CyMath.Geo3D;
 using Brivelin.MeltaBex;
 using Brivelin.MeltaBex.Collections;
 using Brivelin.MeltaBex.Files;
+using Brivelin.MeltaBex.Geometry;
 using Brivelin.MeltaBex.Public;
 using Brivelin.MeltaBex.Renderer;
 using Brivelin.PrilaZo.IO;
@@ -186,6 +188,33 @@ namespace Brivelin.MeltaBex.Tests
 
             Assert.Equal(4, node.DisplayList.FaceCount);
             Assert.Equal(3.0, Area(node.DisplayList), 6);
+        }
+
+        [Fact]
+        public void CrossingEdgesGiveNewVerticesBlendedNormalsAndTexCoords()
+        {
+            // A bow tie: its two edges cross at (1, 1), where GLU makes a new vertex.
+            double[,] p = { { 0, 0 }, { 2, 2 }, { 2, 0 }, { 0, 2 } };
+            Poly3 contour = new Poly3();
+            VertexArray vertices = new VertexArray();
+            for (int i = 0; i < 4; i++)
+            {
+                contour.Points.Add(new Vector3(p[i, 0], p[i, 1], 0));
+                Vertex v = new Vertex();
+                v.x = p[i, 0]; v.y = p[i, 1]; v.nz = 1; v.u = p[i, 0]; v.v = p[i, 1];
+                vertices.Add(ref v);
+            }
+
+            VertexArray tris = VertexTesselator.Tesselate(new Poly3Ex(contour), vertices);
+
+            Assert.Equal(6, tris.Count);
+            for (int i = 0; i < tris.Count; i++)
+            {
+                Vertex t = tris.GetItem(i);
+                Assert.Equal(new[] { 0.0, 0.0, 1.0 }, new[] { t.nx, t.ny, t.nz });
+                Assert.Equal(t.x, t.u, 6);
+                Assert.Equal(t.y, t.v, 6);
+            }
         }
     }
 }
