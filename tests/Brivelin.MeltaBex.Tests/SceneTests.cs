@@ -1,4 +1,6 @@
 using System;
+using System.Drawing;
+using System.Drawing.Imaging;
 using System.IO;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
@@ -214,6 +216,25 @@ namespace Brivelin.MeltaBex.Tests
                 Assert.Equal(new[] { 0.0, 0.0, 1.0 }, new[] { t.nx, t.ny, t.nz });
                 Assert.Equal(t.x, t.u, 6);
                 Assert.Equal(t.y, t.v, 6);
+            }
+        }
+
+        [Fact]
+        public void OpaqueIndexedImageTextureSamplesOpaque()
+        {
+            using (Bitmap image = new Bitmap(2, 2, PixelFormat.Format8bppIndexed))
+            {
+                ColorPalette palette = image.Palette;
+                palette.Entries[0] = Color.FromArgb(255, 200, 100, 50);
+                image.Palette = palette;
+                // The texture factory's name comes from the hidden-string table (stand-in: the id as text).
+                ITexture texture = SceneManager.CreateTexture("#17686");
+                texture.CreateFromImage(image);
+                // Sampled as the raytracers do: filtered, a read as opacity.
+                Color4 texel = new Color4(0, 0, 0, 0);
+                texture.GetTexel(0.5, 0.5, true, texel);
+
+                Assert.Equal(1.0, texel.a, 6);
             }
         }
     }
