@@ -236,6 +236,7 @@ Public Class Form_Waermebruecke_Randbedingungen_Detail
                 If Me.ListView_Koordinaten.Items(auswahl).Selected = True Then
                     Dim frmWaermebruecke_Randbedingungen_Koordinaten_Detail As New Form_Waermebruecke_Randbedingungen_Koordinaten_Detail(Me.Form_Guid, Me.Form_Guid_Randbedingungen, Me.ListView_Koordinaten.Items(auswahl).Tag)
                     frmWaermebruecke_Randbedingungen_Koordinaten_Detail.ShowDialog()
+                    frmWaermebruecke_Randbedingungen_Koordinaten_Detail.Dispose()
                 End If
             Next auswahl
             ListView_fuellen()
@@ -260,6 +261,7 @@ Public Class Form_Waermebruecke_Randbedingungen_Detail
                             .GUID = Guid.NewGuid.ToString
                             Dim frmWaermebruecke_Randbedingungen_Koordinaten_Detail As New Form_Waermebruecke_Randbedingungen_Koordinaten_Detail(Me.Form_Guid, Me.Form_Guid_Randbedingungen, .GUID)
                             frmWaermebruecke_Randbedingungen_Koordinaten_Detail.ShowDialog()
+                            frmWaermebruecke_Randbedingungen_Koordinaten_Detail.Dispose()
                             'Nach Bearbeitung Liste auffrischen
                             ListView_fuellen()
                             Exit For
@@ -279,6 +281,7 @@ Public Class Form_Waermebruecke_Randbedingungen_Detail
                 If Me.ListView_Koordinaten.Items(auswahl).Selected = True Then
                     Dim frmWaermebruecke_Randbedingungen_Koordinaten_Detail As New Form_Waermebruecke_Randbedingungen_Koordinaten_Detail(Me.Form_Guid, Me.Form_Guid_Randbedingungen, Me.ListView_Koordinaten.Items(auswahl).Tag)
                     frmWaermebruecke_Randbedingungen_Koordinaten_Detail.ShowDialog()
+                    frmWaermebruecke_Randbedingungen_Koordinaten_Detail.Dispose()
                 End If
             Next auswahl
             ListView_fuellen()
