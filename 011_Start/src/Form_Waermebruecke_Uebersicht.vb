@@ -1742,6 +1742,7 @@ Public Class Form_Waermebruecke_Uebersicht
             ' The list is rebuilt after the import dialog closes, whatever happened inside it.
             Dim Waermebruecken_einlesen As New Form_Waermebruecke_einlesen(0, 0, "")
             Waermebruecken_einlesen.ShowDialog()
+            Waermebruecken_einlesen.Dispose()
             ListView_Waermebruecken_fuellen()
 
         Catch ex As Exception
@@ -1921,6 +1922,7 @@ Public Class Form_Waermebruecke_Uebersicht
             Next positionszaehler
             Dim Waermebruecken_einlesen As New Form_Waermebruecke_einlesen(1, WB_GUID, "")
             Waermebruecken_einlesen.ShowDialog()
+            Waermebruecken_einlesen.Dispose()
             ListView_Waermebruecken_fuellen()
             Exit Sub
         Catch ex As Exception
