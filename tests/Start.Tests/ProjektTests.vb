@@ -59,6 +59,13 @@ Public Class ProjektTests
         Return Lies(CType(Variable(Liste).GetValue(Nothing), Array).GetValue(Nr), Pfad)
     End Function
 
+    ' Sets a (nested) field of a structure variable of Modul_Variablen, such as VB_Randbedingungen.
+    Private Shared Sub Setze_Variable(Name As String, Pfad As String, Neu As Object)
+        Dim Box As ValueType = Variable(Name).GetValue(Nothing)
+        Setze(Box, Pfad, Neu)
+        Variable(Name).SetValue(Nothing, Box)
+    End Sub
+
     ' The start settings in a data folder of the test's own, a temp folder in it, and an empty project.
     Private Function Temp_Ordner() As String
         Ordner = Path.Combine(Path.GetTempPath(), "Start.Tests-" & Guid.NewGuid().ToString("N"))
@@ -285,6 +292,22 @@ Public Class ProjektTests
             Aktion("Menu_Runterschieben_Click", 1)
             Stimmt("g3 g2")
         End Using
+        Directory.Delete(Ordner, True)
+    End Sub
+
+    <Fact>
+    Public Sub Gleichwertigkeit_ohne_Differenz_behaelt_keinen_alten_Zuschlag()
+        Temp_Ordner()
+        Setze_Variable("VB_Randbedingungen", "Gleichwertigkeit_Art", 1)
+        Eintrag("VB_Waermebruecke", 1, "GUID", "g1", "Aktiv", True, "CalcType", "GWN", "Laenge_Formel", "10",
+                "Gleichwertigkeit.Kategorie_Beiblatt", "A", "Gleichwertigkeit.Bauelement_Referenzwert_Ersatz", 0.5F,
+                "Gleichwertigkeit.Kategorie_B_Referenzwert_Ersatz", 0.3F)
+        Rufe("Modul_Berechnen", "Alles_Berechnen")
+        Assert.Equal(2.0, CSng(Wert("VB_Waermebruecke", 1, "Gleichwertigkeit.Zuschlag_HT")), 3)
+        ' The reference value of category B now lies above the bridge's own: no difference, no surcharge.
+        Eintrag("VB_Waermebruecke", 1, "Gleichwertigkeit.Kategorie_B_Referenzwert_Ersatz", 0.6F)
+        Rufe("Modul_Berechnen", "Alles_Berechnen")
+        Assert.Equal(0.0F, CSng(Wert("VB_Waermebruecke", 1, "Gleichwertigkeit.Zuschlag_HT")))
         Directory.Delete(Ordner, True)
     End Sub
 
