@@ -311,4 +311,24 @@ Public Class ProjektTests
         Directory.Delete(Ordner, True)
     End Sub
 
+    <Fact>
+    Public Sub Letzte_Bruecke_geht_nicht_unter_die_Summenzeile()
+        Temp_Ordner()
+        ' Equivalence proof C with an enclosing area: the list ends with a sum row.
+        Setze_Variable("VB_Randbedingungen", "Gleichwertigkeit_Art", 1)
+        Setze_Variable("VB_Randbedingungen", "Umfassungsflaeche", 400.0F)
+        Brueckenliste("1", "2")
+        Using Uebersicht As New Start.Form_Waermebruecke_Uebersicht()
+            Dim Liste As ListView = Uebersicht.GetType().GetProperty("ListView1", Alle).GetValue(Uebersicht)
+            Meldungen(Sub() Uebersicht.ListView_Waermebruecken_fuellen())
+            Assert.Equal(3, Liste.Items.Count)
+            Liste.Items(1).Selected = True
+            Uebersicht.GetType().GetMethod("Menu_Runterschieben_Click", Alle).Invoke(Uebersicht, {Nothing, EventArgs.Empty})
+        End Using
+        Assert.Equal("g1", Wert("VB_Waermebruecke", 1, "GUID"))
+        Assert.Equal("g2", Wert("VB_Waermebruecke", 2, "GUID"))
+        Assert.Equal("", Wert("VB_Waermebruecke", 3, "GUID"))
+        Directory.Delete(Ordner, True)
+    End Sub
+
 End Class
