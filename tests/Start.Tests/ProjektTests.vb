@@ -331,4 +331,14 @@ Public Class ProjektTests
         Directory.Delete(Ordner, True)
     End Sub
 
+    <Fact>
+    Public Sub Neues_Projekt_uebernimmt_keine_Verluste_des_alten()
+        Temp_Ordner()
+        Eintrag("VB_Waermebruecke", 1, "GUID", "g1", "Berechnung_Verlust", 5.0F, "Gleichwertigkeit.Wert_A_B", 0.2F)
+        Rufe("Modul_Variablen", "Variablen_Zuruecksetzen")
+        Assert.Equal(0.0F, CSng(Wert("VB_Waermebruecke", 1, "Berechnung_Verlust")))
+        Assert.Equal(0.0F, CSng(Wert("VB_Waermebruecke", 1, "Gleichwertigkeit.Wert_A_B")))
+        Directory.Delete(Ordner, True)
+    End Sub
+
 End Class
