@@ -65,9 +65,6 @@ Public Class Form_Allgemeines_Firmendaten
         Try
             Dim i As Integer
 
-            ' Sets the same translated caption as the constructor.
-            Me.Text = MySprache(My.Settings.Beschriftung_Firmendaten)
-
             Me.Text_Name_1.Text = VB_Allgemein.Firmendaten.Name_1
             Me.Text_Name_2.Text = VB_Allgemein.Firmendaten.Name_2
             Me.Text_Strasse.Text = VB_Allgemein.Firmendaten.Strasse
