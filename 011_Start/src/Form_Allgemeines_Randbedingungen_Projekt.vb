@@ -160,22 +160,17 @@ Public Class Form_Allgemeines_Randbedingungen_Projekt
     ' Button "OK" ------------------------------------------------------->
     Private Sub Button_OK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_OK.Click
         Try
-            Dim Was As Integer = If(Combo_Was_Ausdruck.SelectedIndex >= 0, VB6.GetItemData(Combo_Was_Ausdruck, Combo_Was_Ausdruck.SelectedIndex), VB_Randbedingungen.Ausdruck_Was)
-            Dim Wie As Integer = If(Combo_Wie_Ausdruck.SelectedIndex >= 0, VB6.GetItemData(Combo_Wie_Ausdruck, Combo_Wie_Ausdruck.SelectedIndex), VB_Randbedingungen.Ausdruck_Wie)
-            Dim Psi As Integer = If(Combo_Vorlage_Psi_Ausdruck.SelectedIndex >= 0, VB6.GetItemData(Combo_Vorlage_Psi_Ausdruck, Combo_Vorlage_Psi_Ausdruck.SelectedIndex), VB_Randbedingungen.Vorlage_Psi_Ausdruck)
-            Dim fRSI As Integer = If(Combo_Vorlage_fRSI_Ausdruck.SelectedIndex >= 0, VB6.GetItemData(Combo_Vorlage_fRSI_Ausdruck, Combo_Vorlage_fRSI_Ausdruck.SelectedIndex), VB_Randbedingungen.Vorlage_fRSI_Ausdruck)
             ' CSng reads the text with the current culture, matching the culture used when
-            ' Load wrote the value into Text.
+            ' Load wrote the value into Text. It is read first, so a failure changes nothing.
             Dim Flaeche As Single = CSng(Text_Umfassungsflaeche.Text)
-            Dim Anzahl As Integer = If(Auswahl_Varianten_Anzahl.SelectedIndex >= 0, VB6.GetItemData(Auswahl_Varianten_Anzahl, Auswahl_Varianten_Anzahl.SelectedIndex), VB_Randbedingungen.Varianten_Anzahl)
             With VB_Randbedingungen
-                .Ausdruck_Was = Was
-                .Ausdruck_Wie = Wie
-                .Vorlage_Psi_Ausdruck = Psi
-                .Vorlage_fRSI_Ausdruck = fRSI
+                If Combo_Was_Ausdruck.SelectedIndex >= 0 Then .Ausdruck_Was = VB6.GetItemData(Combo_Was_Ausdruck, Combo_Was_Ausdruck.SelectedIndex)
+                If Combo_Wie_Ausdruck.SelectedIndex >= 0 Then .Ausdruck_Wie = VB6.GetItemData(Combo_Wie_Ausdruck, Combo_Wie_Ausdruck.SelectedIndex)
+                If Combo_Vorlage_Psi_Ausdruck.SelectedIndex >= 0 Then .Vorlage_Psi_Ausdruck = VB6.GetItemData(Combo_Vorlage_Psi_Ausdruck, Combo_Vorlage_Psi_Ausdruck.SelectedIndex)
+                If Combo_Vorlage_fRSI_Ausdruck.SelectedIndex >= 0 Then .Vorlage_fRSI_Ausdruck = VB6.GetItemData(Combo_Vorlage_fRSI_Ausdruck, Combo_Vorlage_fRSI_Ausdruck.SelectedIndex)
                 .Umfassungsflaeche = Flaeche
                 .Varianten_Aktiv = Check_Varianten_Aktiv.Value
-                .Varianten_Anzahl = Anzahl
+                If Auswahl_Varianten_Anzahl.SelectedIndex >= 0 Then .Varianten_Anzahl = VB6.GetItemData(Auswahl_Varianten_Anzahl, Auswahl_Varianten_Anzahl.SelectedIndex)
             End With
             ' Close runs only after all values were read and stored, so the dialog stays open
             ' when reading fails and VB_Randbedingungen keeps its previous values.
