@@ -223,11 +223,8 @@ Public Class ProjektTests
     <Fact>
     Public Sub Firmendaten_werden_ohne_gewaehltes_Dezimaltrennzeichen_gespeichert()
         Temp_Ordner()
-        Dim Version = Variable("VB_Version")
-        Dim Box As ValueType = Version.GetValue(Nothing)
         ' A stored separator that no list entry carries: the dialog opens with none chosen.
-        Setze(Box, "Decimaltrennzeichen", 7)
-        Version.SetValue(Nothing, Box)
+        Setze_Variable("VB_Version", "Decimaltrennzeichen", 7)
         Using Firmendaten As New Start.Form_Allgemeines_Firmendaten()
             Firmendaten.Show()
             For Each Name In {"Text_Name_1", "Text_Name_2", "Text_Strasse", "Text_PLZ", "Text_Ort"}
