@@ -303,15 +303,6 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D
         {
             try
             {
-                // Sets one decimal digit on a copy of the current thread culture's number format,
-                // but only when that copy is writable.
-                NumberFormatInfo nfi = (NumberFormatInfo)Thread.CurrentThread.CurrentCulture.NumberFormat.Clone();
-                if (!nfi.IsReadOnly)
-                {
-
-                    nfi.NumberDecimalDigits = 1;
-                }
-
                 // Fallback label position: the midpoint between the first and last node.
                 HeatNode Node2 = poly.nodes[0].CreateMiddel(poly.nodes[poly.nodes.Count - 1]);
 

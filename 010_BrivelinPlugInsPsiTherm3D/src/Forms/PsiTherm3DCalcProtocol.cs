@@ -235,12 +235,6 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
 		{
 			try
 			{
-				// This changes a copy of the NumberFormat of the thread's current culture, so the
-				// culture itself stays as it is after this method returns.
-				NumberFormatInfo nfi = (NumberFormatInfo)Thread.CurrentThread.CurrentCulture.NumberFormat.Clone();
-				if (!nfi.IsReadOnly)
-					nfi.NumberDecimalDigits = 4;
-
 				string format = " {0} / {1} / Wärmestrom {2,10:E4} [W] / Fläche {3,10:E4} [m2] / T Medium {4,13:f3} [°C] / Rsi {5,10:f5} [m2K/W]";
 				string formatAdiabat = " {0} / {1} / Wärmestrom {2,10:E4} [W] / Fläche {3,10:E4} [m2]";
 
@@ -284,10 +278,6 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
 		{
 			try
 			{
-				NumberFormatInfo nfi = (NumberFormatInfo)Thread.CurrentThread.CurrentCulture.NumberFormat.Clone();
-				if (!nfi.IsReadOnly)
-					nfi.NumberDecimalDigits = 4;
-
 				// wir werten nur aus, wenn keine "N" Elemente gegeben sind.
 				bool NElement = false;
 				
@@ -314,9 +304,6 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
 		{
 			try
 			{
-				NumberFormatInfo nfi = (NumberFormatInfo)Thread.CurrentThread.CurrentCulture.NumberFormat.Clone();
-				if (!nfi.IsReadOnly)
-					nfi.NumberDecimalDigits = 5;
 				Writeln(String.Format(ResourceHelper.GetString("Psi-Berechnung nach Basis Ti-Te {0} [W]"), value));
 				Writeln("");
 				Writeln(String.Format(ResourceHelper.GetString("Psi-Berechnung nach Basis innen {0} [W]"), value2));

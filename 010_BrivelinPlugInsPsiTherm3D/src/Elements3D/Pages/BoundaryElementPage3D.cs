@@ -220,14 +220,6 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Pages
                     return;
 
                 // create the never changing rows
-                NumberFormatInfo nf =
-                    (NumberFormatInfo)Thread.CurrentThread.CurrentCulture.NumberFormat.Clone();
-
-                // Only a copy of the culture's NumberFormatInfo is changed, so number formatting
-                // on the rest of the thread stays as it is.
-                if (!nf.IsReadOnly)
-                    nf.NumberDecimalDigits = 4;
-
                 // Clearing and re-adding the rows means every refresh, for example after an edit
                 // or a table change, starts again from exactly three rows.
                 grd_data.Rows.Clear();
