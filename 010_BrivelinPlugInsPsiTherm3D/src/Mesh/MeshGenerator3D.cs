@@ -1583,28 +1583,21 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 
 			using (StreamReader sr = File.OpenText(path))
 			{
-				try
+				LineParse lp = new LineParse(sr);
+				string[] rows = lp.ParseLine();
+
+				int nodeCount = Convert.ToInt32(rows[0]);
+
+				for (int j = 0; j < nodeCount; j++)
 				{
-					LineParse lp = new LineParse(sr);
-					string[] rows = lp.ParseLine();
+					rows = lp.ParseLine();
+					ISuperElement3D seleSource;
 
-					int nodeCount = Convert.ToInt32(rows[0]);
-
-					for (int j = 0; j < nodeCount; j++)
+					// rows[4] is the guid string
+					if ((seleSource = findSEleItemWithGuidString(sEleCollection, rows[4])) != null)
 					{
-						rows = lp.ParseLine();
-						ISuperElement3D seleSource;
-
-						// rows[4] is the guid string
-						if ((seleSource = findSEleItemWithGuidString(sEleCollection, rows[4])) != null)
-						{
-							newSECol.Add(seleSource);
-						}
+						newSECol.Add(seleSource);
 					}
-				}
-				catch
-				{
-					throw;
 				}
 				sr.Close();
 			}
