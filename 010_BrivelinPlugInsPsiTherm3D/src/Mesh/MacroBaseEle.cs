@@ -480,6 +480,17 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                 {
                     if (face.indexList.Length > 2)
                     {
+                        foreach (int ni in face.indexList)
+                        {
+                            pointMin.x = Math.Min(pointMin.x, mesh.coords[ni].coord.x);
+                            pointMin.y = Math.Min(pointMin.y, mesh.coords[ni].coord.y);
+                            pointMin.z = Math.Min(pointMin.z, mesh.coords[ni].coord.z);
+
+                            pointMax.x = Math.Max(pointMax.x, mesh.coords[ni].coord.x);
+                            pointMax.y = Math.Max(pointMax.y, mesh.coords[ni].coord.y);
+                            pointMax.z = Math.Max(pointMax.z, mesh.coords[ni].coord.z);
+                        }
+
                         // Each face is split as a fan from its first node: a quad with nodes
                         // 0,1,2,3 gives triangles (0,1,2) and (0,2,3).
                         int i1 = 0;
@@ -487,17 +498,6 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                         for (int i3 = 2; i3 < face.indexList.Length; i3++)
                         {
                             Poly3 triangle = new Poly3();
-
-                            foreach (int ni in new int[] { face.indexList[i1], face.indexList[i2], face.indexList[i3] })
-                            {
-                                pointMin.x = Math.Min(pointMin.x, mesh.coords[ni].coord.x);
-                                pointMin.y = Math.Min(pointMin.y, mesh.coords[ni].coord.y);
-                                pointMin.z = Math.Min(pointMin.z, mesh.coords[ni].coord.z);
-
-                                pointMax.x = Math.Max(pointMax.x, mesh.coords[ni].coord.x);
-                                pointMax.y = Math.Max(pointMax.y, mesh.coords[ni].coord.y);
-                                pointMax.z = Math.Max(pointMax.z, mesh.coords[ni].coord.z);
-                            }
 
                             // A triangle is kept only if all three sides are longer than 1e-5, so
                             // collapsed nodes produce no degenerate triangles.
