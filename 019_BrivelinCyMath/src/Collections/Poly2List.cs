@@ -975,8 +975,11 @@ namespace Brivelin.CyMath.Collections
 			Poly2List usedPolygons = null;
 			Poly2List newPolygons = null;
 			foreach (Poly2 p1 in this)
+			{
+				if (usedPolygons != null && usedPolygons.Contains(p1))
+					continue;
 				foreach (Poly2 p2 in this)
-					if (p1 != p2 && (usedPolygons == null || (!usedPolygons.Contains(p1) && !usedPolygons.Contains(p2))))
+					if (p1 != p2 && (usedPolygons == null || !usedPolygons.Contains(p2)))
 					{
 						Line2List edges1 = p1.Tag as Line2List;
 						Line2List edges2 = p2.Tag as Line2List;
@@ -1031,6 +1034,7 @@ namespace Brivelin.CyMath.Collections
 							}
 						}
 					}
+			}
 			if (usedPolygons != null && newPolygons != null)
 			{
 				// Removals and additions are applied after both loops finish, because changing the
