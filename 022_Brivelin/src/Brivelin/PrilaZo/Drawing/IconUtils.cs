@@ -31,9 +31,6 @@ namespace Brivelin.PrilaZo.Drawing
 		{
 		}
 
-		[DllImport( "gdi32.dll" )]
-		private static extern int DeleteObject( IntPtr hObject );
-
 		/// <summary>
 		/// Gets an icon for the given path and size using default state attributes.
 		/// Works perfectly with any valid local path.
@@ -313,8 +310,8 @@ namespace Brivelin.PrilaZo.Drawing
 			// FromHbitmap copies the colour bitmap, but it can drop the alpha channel, which is
 			// why the 32-bit case below reads the raw bits instead.
 			Bitmap colorBitmap = Bitmap.FromHbitmap( iconInfo.hbmColor );
-			int iVal = DeleteObject( iconInfo.hbmColor );
-			iVal = DeleteObject( iconInfo.hbmMask );
+			Gdi32Api.DeleteObject( iconInfo.hbmColor );
+			Gdi32Api.DeleteObject( iconInfo.hbmMask );
 			Bitmap bmp = null;
 			if ( Image.GetPixelFormatSize( colorBitmap.PixelFormat ) == 32 )
 			{

@@ -77,6 +77,13 @@ namespace Brivelin.PrilaZo.Win32
 		[DllImport("gdi32.dll")]
 		public static extern int SetTextAlign(IntPtr hdc, int align);
 
+		/// <summary>
+		/// Deletes a pen, brush, font, bitmap, region or palette and frees its system resources
+		/// (true on success).
+		/// </summary>
+		[DllImport("gdi32.dll")]
+		public static extern bool DeleteObject(IntPtr hObject);
+
 		private Gdi32Api() {}
 	}
 }
