@@ -62,18 +62,11 @@ namespace Brivelin.PlugIns.PsiTherm3D.Forms
 		static double MaxTemperature = 0;
 		void worker_DoWork(object sender, DoWorkEventArgs e)
 		{
-			try
-			{
-				// Exceptions from the calculation are passed on, so RunWorkerCompleted gets them
-				// as Error.
-				bool b = DoCalculation(e);
-				if (!b)
-					e.Cancel = true;
-			}
-			catch
-			{
-				throw;
-			}
+			// Exceptions from the calculation are passed on, so RunWorkerCompleted gets them
+			// as Error.
+			bool b = DoCalculation(e);
+			if (!b)
+				e.Cancel = true;
 		}
 		/// <summary>
 		/// Runs on the thread that created the worker, the UI thread, so touching the controls here

@@ -101,17 +101,10 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
         /// </summary>
         private void DoWork(object sender, DoWorkEventArgs e)
         {           
-            try
-            {               
-                // Runs on the worker thread; exceptions reach WorkerCompleted through e.Error, and a
-                // false result is reported there as cancelled.
-                bool b = DoWork(e);
-                if (!b) e.Cancel = true;
-            }
-            catch
-            {
-                throw;
-            }
+            // Runs on the worker thread; exceptions reach WorkerCompleted through e.Error, and a
+            // false result is reported there as cancelled.
+            bool b = DoWork(e);
+            if (!b) e.Cancel = true;
         }
 
         /// <summary>
