@@ -165,9 +165,6 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.ColorBar
 				{
 					PlotManager plotMan = new PlotManager (graphics, viewMap);
 					plotMan.OnWcToDC +=new DraraLio.MeFemThermEvents.OnPlotWtoDcEventHandler(OnPlotWtoDC);
-
-					Pen pen = new Pen (Application.Settings.Selection.SelectionColor, 1);
-					pen.Dispose();
 				}
 				catch
 				{			

@@ -129,10 +129,6 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
 				{
 					PlotManager plotManager = new PlotManager(graphics, viewMap);
 					plotManager.OnWcToDC += new DraraLio.MeFemThermEvents.OnPlotWtoDcEventHandler(plotManager_OnWcToDC);
-
-					Pen pen = new Pen(Application.Settings.Selection.SelectionColor, 1.0f);
-					pen.Dispose();
-
 				}
 				catch
 				{
