@@ -703,7 +703,7 @@ namespace Brivelin.MeltaBex
                         Vector3 p2 = new Vector3();
                         Vector3 p3 = new Vector3();
                         Vector3 p4 = new Vector3();
-                        Vector3 normal1 = null, normal2 = null;
+                        Vector3 normal1 = new Vector3(), normal2 = new Vector3();
 
                         // Face normals are in local space. They are turned into world space with
                         // the transposed inverse world matrix, so they can be compared with
@@ -726,7 +726,6 @@ namespace Brivelin.MeltaBex
                                 // real face is lit.
                                 if (currEdge.f1 < 0)
                                 {
-                                    normal2 = new Vector3();
                                     normal2.CopyValuesFrom(displayList.FaceNormals[currEdge.f2]);
                                     normal2.TransformDirection(invWorld);
 
@@ -739,7 +738,6 @@ namespace Brivelin.MeltaBex
                                 }
                                 else if (currEdge.f2 < 0)
                                 {
-                                    normal1 = new Vector3();
                                     normal1.CopyValuesFrom(displayList.FaceNormals[currEdge.f1]);
                                     normal1.TransformDirection(invWorld);
 
@@ -752,9 +750,7 @@ namespace Brivelin.MeltaBex
                                 }
                                 else
                                 {
-                                    normal1 = new Vector3();
                                     normal1.CopyValuesFrom(displayList.FaceNormals[currEdge.f1]);
-                                    normal2 = new Vector3();
                                     normal2.CopyValuesFrom(displayList.FaceNormals[currEdge.f2]);
 
                                     normal1.TransformDirection(invWorld);
