@@ -202,10 +202,6 @@ namespace Brivelin.MeltaBex.EasyPreview
 					mMyPreview.Redraw();
 				}
 			}
-			catch
-			{
-				throw;
-			}
 			finally
 			{
 				this.ClearObjects();
