@@ -222,12 +222,7 @@ namespace A
 					{
 						return null;
 					}
-					bool created = retVal.CreateFromImage(bmp);
-					bmp.Dispose();
-					if (!created)
-					{
-						success = false;
-					}
+					success = retVal.CreateFromImage(bmp);
 				}
 
 
