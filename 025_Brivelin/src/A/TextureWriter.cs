@@ -155,59 +155,53 @@ namespace A
 			}
 
 			bool retVal = true;
-			Bitmap tBmp = null;
 
 			// save the texture canvas bitmap to the stream
 			try
 			{
 				// create a index bitmap and safe it
-				tBmp = tex.CreateBitmap();
-	
-				// A null bitmap from the texture counts as a failed write with nothing written to
-				// the stream.
-				if (tBmp == null)
+				using (Bitmap tBmp = tex.CreateBitmap())
 				{
-					retVal = false;
-				}
-				else
-				{
-					// The comparisons are exact and case-sensitive, so callers of this overload
-					// must pass a lowercased extension with its dot.
-					if (ext == ".bmp")
+					// A null bitmap from the texture counts as a failed write with nothing written to
+					// the stream.
+					if (tBmp == null)
 					{
-						tBmp.Save(inStream, ImageFormat.Bmp);
-					}
-					else if (ext == ".jpg" || ext == ".jpeg")
-					{
-						tBmp.Save(inStream, ImageFormat.Jpeg);
-					}
-					else if (ext == ".png")
-					{
-						tBmp.Save(inStream, ImageFormat.Png);
-					}
-					else if (ext == ".gif")
-					{
-						tBmp.Save(inStream, ImageFormat.Gif);
+						retVal = false;
 					}
 					else
 					{
-						// An unknown extension writes nothing and reports failure, but the bitmap
-						// is still disposed below.
-						retVal = false;
+						// The comparisons are exact and case-sensitive, so callers of this overload
+						// must pass a lowercased extension with its dot.
+						if (ext == ".bmp")
+						{
+							tBmp.Save(inStream, ImageFormat.Bmp);
+						}
+						else if (ext == ".jpg" || ext == ".jpeg")
+						{
+							tBmp.Save(inStream, ImageFormat.Jpeg);
+						}
+						else if (ext == ".png")
+						{
+							tBmp.Save(inStream, ImageFormat.Png);
+						}
+						else if (ext == ".gif")
+						{
+							tBmp.Save(inStream, ImageFormat.Gif);
+						}
+						else
+						{
+							// An unknown extension writes nothing and reports failure, but the bitmap
+							// is still disposed by the using.
+							retVal = false;
+						}
 					}
-					// dispose the texture canvas bitmap
-					tBmp.Dispose();
 				}
 
 			}
 			catch
 			{
-				// Exceptions from bitmap creation or saving turn into a false result, and any
-				// created bitmap is disposed on this path.
-				if (tBmp != null)
-				{
-					tBmp.Dispose();
-				}
+				// Exceptions from bitmap creation or saving turn into a false result; the using has
+				// already disposed any created bitmap.
 				retVal = false;
 			}
 
