@@ -198,6 +198,24 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             Assert.Equal(3, poly.Polygon.PointCount);
         }
 
+        /// <summary>Starts the wind arrow, picks the line to cut and then the crossing lines, and gives back the lines on
+        /// y = 0 in the document's foils and the views' foils.</summary>
+        private static BaseLine[] CutWithWindArrow(Document doc, BaseLine cut, params BaseLine[] crossings)
+        {
+            typeof(Graphics2D).GetMethod("AddLineElementToolMenuClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(new Graphics2D(), new object[] { doc.Views[0], System.Guid.Empty });
+
+            Tools.ToolLineSelect pick = (Tools.ToolLineSelect)doc.ToolStack.Peek();
+            pick.selectedObj.Add(cut);
+            pick.Menu_LineSelectionEnd(null, System.EventArgs.Empty);
+            Tools.ToolLineSelectTargetObjs target = Assert.IsType<Tools.ToolLineSelectTargetObjs>(doc.ToolStack.Peek());
+            foreach (BaseLine crossing in crossings)
+                target.selectedObj.Add(crossing);
+            target.Menu_LineSelectionEnd(null, System.EventArgs.Empty);
+
+            return doc.DocumentGroup.BaseObjectList.Cast<BFoil>().Concat(doc.Views.Cast<IView>().Select(v => (BFoil)v.ViewMap.ViewFoil))
+                .SelectMany(f => f.BaseObjectList.Cast<object>()).OfType<BaseLine>().Where(l => l.StartPoint.y == 0 && l.EndPoint.y == 0).Distinct().ToArray();
+        }
+
         /// <summary>The wind arrow (line separation) from the modification toolbar: the lines picked first are cut where the
         /// lines picked next cross them. Its pick tools are pushed on the separation tool and hand their picks to it.</summary>
         [Fact]
@@ -208,17 +226,8 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             Feed(doc, new LineTool(doc, doc.Views[0].ActiveFoil, "Line", null, Tool.ExclusiveMode.Exclusive), new Vector3(1, -1, 0), new Vector3(1, 1, 0));
             BaseLine[] lines = ObjectsOf<BaseLine>(doc);
             BaseLine cut = lines.Single(l => l.EndPoint.x == 4.0);
-            typeof(Graphics2D).GetMethod("AddLineElementToolMenuClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(new Graphics2D(), new object[] { doc.Views[0], System.Guid.Empty });
 
-            Tools.ToolLineSelect pick = (Tools.ToolLineSelect)doc.ToolStack.Peek();
-            pick.selectedObj.Add(cut);
-            pick.Menu_LineSelectionEnd(null, System.EventArgs.Empty);
-            Tools.ToolLineSelectTargetObjs target = Assert.IsType<Tools.ToolLineSelectTargetObjs>(doc.ToolStack.Peek());
-            target.selectedObj.Add(lines.Single(l => l != cut));
-            target.Menu_LineSelectionEnd(null, System.EventArgs.Empty);
-
-            BaseLine[] pieces = doc.DocumentGroup.BaseObjectList.Cast<BFoil>().Concat(doc.Views.Cast<IView>().Select(v => (BFoil)v.ViewMap.ViewFoil))
-                .SelectMany(f => f.BaseObjectList.Cast<object>()).OfType<BaseLine>().Where(l => l.StartPoint.y == 0 && l.EndPoint.y == 0).Distinct().ToArray();
+            BaseLine[] pieces = CutWithWindArrow(doc, cut, lines.Single(l => l != cut));
             Assert.Equal(new[] { 0.0, 1.0 }, pieces.Select(l => l.StartPoint.x).OrderBy(x => x).ToArray());
             Assert.Equal(new[] { 1.0, 4.0 }, pieces.Select(l => l.EndPoint.x).OrderBy(x => x).ToArray());
         }
@@ -234,18 +243,8 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             Feed(doc, new LineTool(doc, doc.Views[0].ActiveFoil, "Line", null, Tool.ExclusiveMode.Exclusive), new Vector3(0, -1, 0), new Vector3(2, 1, 0));
             BaseLine[] lines = ObjectsOf<BaseLine>(doc);
             BaseLine cut = lines.Single(l => l.EndPoint.x == 4.0);
-            typeof(Graphics2D).GetMethod("AddLineElementToolMenuClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(new Graphics2D(), new object[] { doc.Views[0], System.Guid.Empty });
 
-            Tools.ToolLineSelect pick = (Tools.ToolLineSelect)doc.ToolStack.Peek();
-            pick.selectedObj.Add(cut);
-            pick.Menu_LineSelectionEnd(null, System.EventArgs.Empty);
-            Tools.ToolLineSelectTargetObjs target = Assert.IsType<Tools.ToolLineSelectTargetObjs>(doc.ToolStack.Peek());
-            foreach (BaseLine crossing in lines.Where(l => l != cut))
-                target.selectedObj.Add(crossing);
-            target.Menu_LineSelectionEnd(null, System.EventArgs.Empty);
-
-            BaseLine[] pieces = doc.DocumentGroup.BaseObjectList.Cast<BFoil>().Concat(doc.Views.Cast<IView>().Select(v => (BFoil)v.ViewMap.ViewFoil))
-                .SelectMany(f => f.BaseObjectList.Cast<object>()).OfType<BaseLine>().Where(l => l.StartPoint.y == 0 && l.EndPoint.y == 0).Distinct().ToArray();
+            BaseLine[] pieces = CutWithWindArrow(doc, cut, lines.Where(l => l != cut).ToArray());
             Assert.Equal(new[] { 0.0, 1.0 }, pieces.Select(l => l.StartPoint.x).OrderBy(x => x).ToArray());
             Assert.Equal(new[] { 1.0, 4.0 }, pieces.Select(l => l.EndPoint.x).OrderBy(x => x).ToArray());
         }
