@@ -17,11 +17,11 @@ namespace DraraLio.Tests
         // adiabatic.
         const double D1 = 0.2, D2 = 0.1, L1 = 0.5, L2 = 0.04, H = 0.3;
 
-        static Net2D Wall()
+        static Net2D Wall(int topSection = 0)
         {
             return new Net2D(Net2D.Steps(0, 0.025, D1, 0.0125, D1 + D2), Net2D.Steps(0, 0.1, H),
                 (x, y) => x < D1 ? 1 : 2,
-                (x, y) => x < 1e-9 ? 1 : x > D1 + D2 - 1e-9 ? 2 : 0);
+                (x, y) => x < 1e-9 ? 1 : x > D1 + D2 - 1e-9 ? 2 : y > H - 1e-9 ? topSection : 0);
         }
 
         // The net file is read by its base name; the file name's suffix is a hidden string, whose
@@ -117,9 +117,7 @@ namespace DraraLio.Tests
         {
             // The wall with its top face under convection (section 3): the top corner at x = 0.3
             // lies on a fixed edge listed before that top edge.
-            Net2D wall = new Net2D(Net2D.Steps(0, 0.025, D1, 0.0125, D1 + D2), Net2D.Steps(0, 0.1, H),
-                (x, y) => x < D1 ? 1 : 2,
-                (x, y) => x < 1e-9 ? 1 : x > D1 + D2 - 1e-9 ? 2 : y > H - 1e-9 ? 3 : 0);
+            Net2D wall = Wall(3);
             var bc = new Dictionary<int, double[]> { { 1, new[] { 1, 20.0, 0 } }, { 2, new[] { 1, -10.0, 0 } }, { 3, new[] { 3, 1 / 0.13, 20 } } };
             HeatConduction2D heat = new HeatConduction2D(StiffnessMatrixBase.SolverType.solv_default);
             wall.Fill(heat, new[] { L1, L2 }, bc);
