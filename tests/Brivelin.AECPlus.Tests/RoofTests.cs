@@ -128,9 +128,8 @@ namespace Brivelin.AECPlus.Tests
             // what BFoilAEC.AdjustObjects asks of a roof when its storey's level changes
             BaseRoofShape roof = RectangleRoof(10.0, 8.0, Math.PI / 4);
             var parts = new System.Collections.Generic.List<CyAEC.Elements.AECElement>();
-            for (int k = -1; k < parts.Count; k++)
-                foreach (CyAEC.Elements.AECElement child in (k < 0 ? roof : parts[k]).Children)
-                    parts.Add(child);
+            foreach (CyAEC.Elements.AECElement child in roof.FindChildren(null, true))
+                parts.Add(child);
             double[] before = parts.ConvertAll(p => p.Transformation.ExtractTranslate().z).ToArray();
 
             roof.OnFoilLevelChanged(roof.ParentStory, 1.0);
