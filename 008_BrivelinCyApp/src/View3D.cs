@@ -42,10 +42,6 @@ namespace Brivelin.CyApp
             base(mdiParent, document, id ,properties)
         {
             InitializeComponent();
-            // This writes to the CreateParams object the getter returns, before the handle exists.
-            // CS_OWNDC keeps one device context for the window, which renderers that bind to the
-            // DC rely on.
-            this.CreateParams.ClassStyle = this.CreateParams.ClassStyle | (int)WindowClassStyles.CS_HREDRAW | (int)WindowClassStyles.CS_VREDRAW | (int)WindowClassStyles.CS_OWNDC;
 
             // Opaque with AllPaintingInWmPaint means Windows Forms never erases the background, so
             // the renderer must fill the whole client area on each paint or stale pixels remain.

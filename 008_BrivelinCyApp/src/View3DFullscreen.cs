@@ -39,8 +39,6 @@ namespace Brivelin.CyApp
             InitializeComponent();
             // CS_OWNDC gives the renderer one lasting device context, and Opaque with no
             // background painting means each paint must cover the whole client area.
-            this.CreateParams.ClassStyle = this.CreateParams.ClassStyle | (int)WindowClassStyles.CS_HREDRAW | (int)WindowClassStyles.CS_VREDRAW | (int)WindowClassStyles.CS_OWNDC;
-
             this.SetStyle(ControlStyles.AllPaintingInWmPaint, true);
             this.SetStyle(ControlStyles.Opaque, true);
             this.SetStyle(ControlStyles.ResizeRedraw, true);
