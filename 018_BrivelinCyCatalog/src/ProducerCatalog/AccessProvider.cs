@@ -871,7 +871,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                     // The company file name is the producer folder's name with the extension from
                     // CP.L(16306), placed inside that same folder. GetCompanyNode and
                     // FillCompanyNode build the same path.
-                    string path = Path.Combine(item.RootDirectory, Path.GetFileName(item.RootDirectory) + CP.L(16306));
+                    string path = CompanyFilePath(item.RootDirectory);
                     CatalogTreeNodeProducer cNode = new CatalogTreeNodeProducer();
                     cNode.PreviewDescription = ResourceHelper.GetString(CP.L(9052));
                     cNode.RootDirectory = item.RootDirectory;
@@ -1001,15 +1001,14 @@ namespace Brivelin.CyCatalog.ProducerCatalog
             }
             // The file name must match the one GetCompanyNode and GetProducerNodesByFilter look
             // up; otherwise the details are written but never found.
-            string str = Path.GetFileName(_CompanyNode.RootDirectory) + CP.L(16306);
-            xmlDocument.Save(Path.Combine(_CompanyNode.RootDirectory, str));
+            xmlDocument.Save(CompanyFilePath(_CompanyNode.RootDirectory));
         }
         public CatalogTreeNodeProducer GetCompanyNode(string _RootPath)
         {
             CatalogTreeNodeProducer catalogTreeNodeProducer = new CatalogTreeNodeProducer();
             catalogTreeNodeProducer.PreviewDescription = ResourceHelper.GetString(CP.L(9052));
             catalogTreeNodeProducer.RootDirectory = _RootPath;
-            string path = Path.Combine(_RootPath, Path.GetFileName(_RootPath) + CP.L(16306));
+            string path = CompanyFilePath(_RootPath);
             if (File.Exists(path))
             {
                 XPathDocument xPathDocument = new XPathDocument(Path.Combine(_RootPath, path));
@@ -1086,6 +1085,15 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                 }
             }
             return catalogTreeNodeProducer;
+        }
+        /// <summary>
+        /// The company file of a producer folder: named after the folder, with the extension from
+        /// CP.L(16306), inside that folder.
+        /// </summary>
+        /// <param name="_RootPath">The producer folder</param>
+        private static string CompanyFilePath(string _RootPath)
+        {
+            return Path.Combine(_RootPath, Path.GetFileName(_RootPath) + CP.L(16306));
         }
         #endregion
         #endregion
