@@ -819,6 +819,23 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		}
 		#endregion
 
+		/// <summary>
+		/// The top level of the document's terrain, or 0 when there is no document or the
+		/// document has no environment (the preview or the interpreter constructor).
+		/// </summary>
+		protected double TerrainTopLevel
+		{
+			get
+			{
+				if (Document == null)
+					return 0.0;
+				BEnvironment environment = AECManager.GetEnvironment(Document);
+				if (environment != null)
+					return environment.Terrain.TopLevel;
+				return 0.0;
+			}
+		}
+
 		public abstract Vertex3List HeightPoints
 		{
 			get;

@@ -281,12 +281,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             // This must match the grid size used in ConstructSolidGeometry, where heightPoints
             // holds segs * segs points stored row by row at i * segs + j.
             int segs = props.Segments * 3;
-            double Z = 0;
-
-            if (Document != null && AECManager.GetEnvironment(Document) != null)
-            {
-                Z = AECManager.GetEnvironment(Document).Terrain.TopLevel;
-            }
+            double Z = TerrainTopLevel;
 
             // add points to the visual representation...
             foreach (CyMath.Geo3D.VertexTriangle3 t in TerrainMath.DelauneyTriangulate(heightPoints))
@@ -348,12 +343,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
                 return;
             }
 
-            double Z = 0;
-
-            if (Document != null && AECManager.GetEnvironment(Document) != null)
-            {
-                Z = AECManager.GetEnvironment(Document).Terrain.TopLevel;
-            }
+            double Z = TerrainTopLevel;
 
             double height     = data.Height;
             int segs          = data.Segments * 3;

@@ -259,9 +259,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			// Segments points each. For example, 13 segments give 39 points per row and 1521 in
 			// the grid.
 			int heightPointsPerRow = TFDProps.Segments * 3;
-			double topLevel=0.0;
-			if( this.Document != null && AECManager.GetEnvironment(this.Document) != null )
-				topLevel=AECManager.GetEnvironment(this.Document).Terrain.TopLevel;
+			double topLevel=TerrainTopLevel;
 			
 			foreach(VertexTriangle3 t in TerrainMath.DelauneyTriangulate(this.heightPoints))
 			{
@@ -381,10 +379,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			if( TFDProps == null )
 				return;
 
-			double topLevel = 0.0;
-			
-			if( this.Document != null && AECManager.GetEnvironment(this.Document) != null )
-				topLevel=AECManager.GetEnvironment(this.Document).Terrain.TopLevel;
+			double topLevel = TerrainTopLevel;
 
 			// The depth is negative, so multiplying by profile factors in 0..1 gives cuts from 0
 			// down to -Height below the top level.

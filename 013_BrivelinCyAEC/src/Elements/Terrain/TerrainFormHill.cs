@@ -252,9 +252,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             baseGeometry.ClearGeometry();
 
 			int segments = props.Segments;			
-			double base_altitude = 0.0;
-			if (this.Document != null && CyAEC.AECManager.GetEnvironment(this.Document) != null)
-				base_altitude = CyAEC.AECManager.GetEnvironment(this.Document).Terrain.TopLevel;
+			double base_altitude = TerrainTopLevel;
 
 			VertexTriangle3List sols = TerrainMath.DelauneyTriangulate(this.heightPoints);
 			foreach(VertexTriangle3 triangle in sols)
@@ -312,9 +310,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			if (props == null)
 				return;
 
-			double baseAltitude = 0.0;
-			if (this.Document != null && CyAEC.AECManager.GetEnvironment(this.Document) != null)
-				baseAltitude = CyAEC.AECManager.GetEnvironment(this.Document).Terrain.TopLevel;
+			double baseAltitude = TerrainTopLevel;
 
 			double height = props.Height;
 			int segments = props.Segments;

@@ -273,11 +273,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			int segments = myProps.Segments;
 
 			// Update
-			double topZ = 0;
-			if (this.Document != null && AECManager.GetEnvironment(this.Document) != null)
-			{
-				topZ = AECManager.GetEnvironment(this.Document).Terrain.TopLevel;
-			}
+			double topZ = TerrainTopLevel;
 
 			// The top surface is triangulated from the same heightPoints. ConstructSolidGeometry
 			// must have run first, or heightPoints is null.
@@ -378,13 +374,9 @@ namespace Brivelin.CyAEC.Elements.Terrain
 				return;
 			}
 
-			double topZ = 0;
 			// With no document (the preview or the interpreter constructor), the terrain top is
 			// taken as 0.
-			if (this.Document != null && AECManager.GetEnvironment(this.Document) != null)
-			{
-				topZ = AECManager.GetEnvironment(this.Document).Terrain.TopLevel;
-			}
+			double topZ = TerrainTopLevel;
 
 			double depth = - myProps.Height;
 			int segments = myProps.Segments;

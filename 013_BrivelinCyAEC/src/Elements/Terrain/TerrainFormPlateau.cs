@@ -236,10 +236,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             // This must match the grid size used in ConstructSolidGeometry, because heightPoints
             // is indexed with it.
             int SEG_BASE = props.Segments * 3;
-            double terrainBase = 0.0;
-
-            if(Document != null && AECManager.GetEnvironment(Document) != null)
-                 terrainBase = AECManager.GetEnvironment(Document).Terrain.TopLevel;
+            double terrainBase = TerrainTopLevel;
 
             // The top surface is triangulated from the height points themselves, so a null
             // heightPoints cannot produce a preview.
@@ -303,10 +300,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
                 return;
 
 
-            double terrainBase = 0.0;
-
-            if (Document != null && AECManager.GetEnvironment(Document) != null)
-                terrainBase = AECManager.GetEnvironment(Document).Terrain.TopLevel;
+            double terrainBase = TerrainTopLevel;
 
             double height = props.Height;
 

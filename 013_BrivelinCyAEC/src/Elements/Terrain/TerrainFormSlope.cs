@@ -249,9 +249,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             groundNode.ClearGeometry();
 
             int segments = localProps.Segments;
-            double topLevel = 0;
-            if (Document != null && AECManager.GetEnvironment(Document) != null)
-                topLevel = AECManager.GetEnvironment(Document).Terrain.TopLevel;
+            double topLevel = TerrainTopLevel;
 
             // This requires heightPoints to have been built by ConstructSolidGeometry.
             foreach (VertexTriangle3 tri in  TerrainMath.DelauneyTriangulate(heightPoints)) {
@@ -304,9 +302,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			if (localProps == null)
                 return;
 
-            double topLevel = 0;
-            if (Document != null && AECManager.GetEnvironment(Document) != null)
-                topLevel = AECManager.GetEnvironment(Document).Terrain.TopLevel;
+            double topLevel = TerrainTopLevel;
 
 			double height = localProps.Height;
 			int segments = localProps.Segments;
