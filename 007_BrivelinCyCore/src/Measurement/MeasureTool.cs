@@ -197,10 +197,7 @@ namespace Brivelin.CyCore.Measurement
 						}
 						// This pops the line constraint pushed by ShowPreview. As in RemovePreview,
 						// it is popped only if it is still on top.
-						if(constraintLine != null && object.ReferenceEquals(constraintLine, ToolConstraintStack.Peek())) {
-							ToolConstraintStack.Pop();
-							constraintLine = null;
-						}
+						PopConstraintLine();
 						InsertMeasure();
 						Points.Clear();
 						measurePoints.Clear();
@@ -600,10 +597,7 @@ namespace Brivelin.CyCore.Measurement
 			} catch(Exception ex) {
 				Logging.Log(this, A.UA.L(78197), ex, LoggingType.Error);
 				previewMeasure = null;
-				if(object.ReferenceEquals(constraintLine, ToolConstraintStack.Peek())) {
-					ToolConstraintStack.Pop();
-					constraintLine = null;
-				}
+				PopConstraintLine();
 				return;
 			}
 
@@ -668,6 +662,14 @@ namespace Brivelin.CyCore.Measurement
 
 			// The constraint is popped only if it is still on top, so a constraint pushed later is
 			// left in place.
+			PopConstraintLine();
+		}
+
+		/// <summary>
+		/// Pops the line constraint pushed by ShowPreview and forgets it, but only if it is still
+		/// on top of the constraint stack
+		/// </summary>
+		void PopConstraintLine() {
 			if(constraintLine != null && object.ReferenceEquals(constraintLine, ToolConstraintStack.Peek())) {
 				ToolConstraintStack.Pop();
 				constraintLine = null;
