@@ -455,10 +455,8 @@ namespace Brivelin.CyCore.UndoRedo
 							// Reversing them restores the recording order that the vector and data
 							// lists use. The vectors are reversed the same way.
 							undoRedoList.Reverse ();
-							Vector3List orderedVectors = new Vector3List ();
-							for (int k = undoRedoList.Count - 1; k >= 0; k--)
-								orderedVectors.Add (vectors[k]);
-							m_manager.Document.MoveObjects (undoRedoList, orderedVectors, false);
+							vectors.Reverse ();
+							m_manager.Document.MoveObjects (undoRedoList, vectors, false);
 							break;
 						}
 					case UndoManager.UndoType.Rotated:
