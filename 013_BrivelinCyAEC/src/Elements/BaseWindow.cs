@@ -201,13 +201,6 @@ namespace Brivelin.CyAEC.Elements
 			}
 		}
 
-		public override bool IsMutableBy(Modifications modification)
-		{
-			// Every modification is allowed, moving and property edits too; inside a wall the
-			// constraint below keeps the window in it.
-			return true;
-		}
-
 		// an openingobjects constraint gets taken only if we are NOT inside a wall
 		// the openingsmutableelement constraint fullfills the requiremnts for a window inside a wall
 		public override ToolConstraint GetMutationConstraint(Tool tool,Modifications modification)
