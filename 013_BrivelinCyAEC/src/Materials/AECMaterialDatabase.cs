@@ -115,6 +115,20 @@ namespace Brivelin.CyAEC.Materials
         }
 
         /// <summary>
+        /// The user library file in GlobalConfig.UserMaterialPath, or an empty string when that
+        /// path is not set or its folder does not exist.
+        /// </summary>
+        private static string GetUserMaterialDatabasePath()
+        {
+            //is user material path defined, and does it exist on disk?
+            if (string.IsNullOrEmpty(GlobalConfig.UserMaterialPath) || !Directory.Exists(GlobalConfig.UserMaterialPath))
+                return string.Empty;
+
+            return System.IO.Path.Combine(GlobalConfig.UserMaterialPath, ResourceHelper.GetString("UserMaterialDatabaseName") +
+                                          CyConfig.DefaultConfigExtension);
+        }
+
+        /// <summary>
         /// Reads materials from the built-in materials database.
         /// </summary>
         public void ReadDatabase()
@@ -152,23 +166,14 @@ namespace Brivelin.CyAEC.Materials
             try
             {
 
-                string UserMaterialDatabasePath = string.Empty;
+                string UserMaterialDatabasePath = GetUserMaterialDatabasePath();
 
-                if (!string.IsNullOrEmpty(GlobalConfig.UserMaterialPath))
-                {
-                    //is user material path defined, and does it exist on disk?
-
-                    if (!Directory.Exists(GlobalConfig.UserMaterialPath))
-                    {                        
-                        // The missing folder is reported to the user, but loading still continues,
-                        // using the fallback library.
-                        DialogResult ShowErrorResult = MessageBox.Show(String.Format(Txt._UserDefinedMaterialPathNotFoundFailover, GlobalConfig.UserMaterialPath));
-                    }
-                    else
-                    {
-                        UserMaterialDatabasePath = System.IO.Path.Combine(GlobalConfig.UserMaterialPath, ResourceHelper.GetString("UserMaterialDatabaseName") +
-                                                                    CyConfig.DefaultConfigExtension);
-                    }            
+                // A user path that is set but gave no database path names a missing folder.
+                if (UserMaterialDatabasePath.Length == 0 && !string.IsNullOrEmpty(GlobalConfig.UserMaterialPath))
+                {                        
+                    // The missing folder is reported to the user, but loading still continues,
+                    // using the fallback library.
+                    DialogResult ShowErrorResult = MessageBox.Show(String.Format(Txt._UserDefinedMaterialPathNotFoundFailover, GlobalConfig.UserMaterialPath));
                 }
 
                 // When no user path is set, or the folder is missing, the path stays empty.
@@ -289,10 +294,7 @@ namespace Brivelin.CyAEC.Materials
                 }
                                 
                 // The user library is opened from the same place ReadDatabase reads it from.
-                string UserMaterialDatabasePath = string.Empty;
-                if (!string.IsNullOrEmpty(GlobalConfig.UserMaterialPath) && Directory.Exists(GlobalConfig.UserMaterialPath))
-                    UserMaterialDatabasePath = System.IO.Path.Combine(GlobalConfig.UserMaterialPath, ResourceHelper.GetString("UserMaterialDatabaseName") +
-                                                                CyConfig.DefaultConfigExtension);
+                string UserMaterialDatabasePath = GetUserMaterialDatabasePath();
 
                 if (File.Exists(UserMaterialDatabasePath))
                     userDB = new CyConfig(UserMaterialDatabasePath);
