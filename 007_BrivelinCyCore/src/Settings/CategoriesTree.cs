@@ -250,10 +250,6 @@ namespace Brivelin.CyCore.Settings
         private void Bulk(CheckType ct)
         {
             checkType = ct;
-            // UPDATE reads the current list to set the nodes, so it must not be cleared first; the
-            // other modes rebuild it through OnAfterCheck.
-            if (checkType != CheckType.UPDATE)
-                metaTypeNodeList.Clear();
 
             foreach (UltraTreeNode metaTypeNode in this.Nodes)
             {
