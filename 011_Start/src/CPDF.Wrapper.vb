@@ -5,7 +5,7 @@ Imports System.Runtime.InteropServices
 
 Namespace Start
 ''' <summary>
-''' The part of the PDF wrapper that CPDF.vb and CPDF.2.vb lack: the engine instance, the SDK types those files name
+''' The part of the PDF wrapper that CPDF.vb and CPDF.SdkTypes.vb lack: the engine instance, the SDK types those files name
 ''' and the wrapper members the print path calls (merging the section PDFs into one file with bookmarks). Every
 ''' member passes m_Instance to the engine first; Boolean results are True for a nonzero engine result.
 ''' </summary>
