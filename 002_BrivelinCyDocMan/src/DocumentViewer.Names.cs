@@ -5,7 +5,7 @@ namespace Brivelin.CyDocMan
 {
 	/// <summary>
 	/// The tree, toolbars manager and dock areas of DocumentViewer.cs under the names
-	/// InitializeComponent (DocumentViewer.6.cs) and the other parts set and read.
+	/// InitializeComponent (DocumentViewer.Designer.cs) and the other parts set and read.
 	/// </summary>
 	public partial class DocumentViewer
 	{
