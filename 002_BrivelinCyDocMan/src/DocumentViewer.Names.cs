@@ -19,8 +19,6 @@ namespace Brivelin.CyDocMan
 		private UltraToolbarsDockArea rightDockingArea { get { return hierarchyToolbarsDockAreaRight; } set { hierarchyToolbarsDockAreaRight = value; } }
 		private UltraToolbarsDockArea lowerDockingArea { get { return hierarchyToolbarsDockAreaBottom; } set { hierarchyToolbarsDockAreaBottom = value; } }
 		private UltraToolbarsManager c { get { return hierarchyTBManager; } }
-		// The tree under its obfuscated name (also the owner of the viewer's dialogs).
-		private UltraTree b { get { return ultraTree1; } }
 		// Set while AddDocument fills a document's nodes, so their check events are not taken as
 		// the user's (l); when set, AddDocument leaves the document's nodes empty (m).
 		private bool l;

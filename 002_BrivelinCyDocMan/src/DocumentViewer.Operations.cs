@@ -395,7 +395,7 @@ namespace Brivelin.CyDocMan
 			// The list dialog applies the page data on OK and handles defaults on cancel.
 			cyListDialog.DataEventHandling = PageEventHandlingType.OnOk;
 			cyListDialog.DefaultsEventHandling = PageEventHandlingType.OnCancel;
-			if ( cyListDialog.ShowDialog( b, basePropertiesCollList ) ==
+			if ( cyListDialog.ShowDialog( ultraTree, basePropertiesCollList ) ==
 				DialogResult.OK )
 			{
 				// Inserts the builing in the views :
@@ -528,7 +528,7 @@ namespace Brivelin.CyDocMan
 			}
 			cyListDialog.DataEventHandling = PageEventHandlingType.OnOk;
 			cyListDialog.DefaultsEventHandling = PageEventHandlingType.OnCancel;
-			if ( cyListDialog.ShowDialog( b, basePropertiesCollList ) ==
+			if ( cyListDialog.ShowDialog( ultraTree, basePropertiesCollList ) ==
 				DialogResult.OK )
 			{
 				// Disables views which do not handle the current plan

@@ -258,7 +258,7 @@ namespace Brivelin.CyDocMan
             BEnvironment env = AECManager.GetEnvironment(doc);
             if (env == null) return;
 
-            b.BeginUpdate();
+            ultraTree.BeginUpdate();
 
             // The document's subtree is rebuilt from scratch each time. Without this, a second
             // call would add duplicate keys.
@@ -308,7 +308,7 @@ namespace Brivelin.CyDocMan
             l = false;
             // The argument passed with EndUpdate must stay matched with the BeginUpdate above. An
             // early return between the two would leave the tree in update mode.
-            b.EndUpdate(true);
+            ultraTree.EndUpdate(true);
         }
 
         /// <summary>
@@ -318,7 +318,7 @@ namespace Brivelin.CyDocMan
         private void AddDocumentNode(Document doc)
         {
             l = true;
-            UltraTreeNode docNode = b.Nodes.Add(doc.DocumentGuid.ToString(), doc.DocumentName);
+            UltraTreeNode docNode = ultraTree.Nodes.Add(doc.DocumentGuid.ToString(), doc.DocumentName);
             docNode.Override.LabelEdit = DefaultableBoolean.True;
             // The tag is set before AddDocument runs, because the child builders read the Document
             // back from this node's Tag to prefix their keys.
@@ -337,7 +337,7 @@ namespace Brivelin.CyDocMan
             UltraTreeNode dwgRootNode = this.GetViewRootNode(doc);
             if (dwgRootNode == null)
                 return;
-            b.Nodes.Remove(dwgRootNode);
+            ultraTree.Nodes.Remove(dwgRootNode);
         }
 
         /// <summary>
@@ -353,7 +353,7 @@ namespace Brivelin.CyDocMan
                 return;
 
             // Clear the Tree
-            b.Nodes.Clear();
+            ultraTree.Nodes.Clear();
 
             // Ensure that we do not have these tools visible
             foreach (UltraToolbar utb in c.Toolbars)
