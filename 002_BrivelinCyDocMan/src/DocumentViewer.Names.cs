@@ -18,7 +18,6 @@ namespace Brivelin.CyDocMan
 		private UltraToolbarsDockArea leftDockingArea { get { return hierarchyToolbarsDockAreaLeft; } set { hierarchyToolbarsDockAreaLeft = value; } }
 		private UltraToolbarsDockArea rightDockingArea { get { return hierarchyToolbarsDockAreaRight; } set { hierarchyToolbarsDockAreaRight = value; } }
 		private UltraToolbarsDockArea lowerDockingArea { get { return hierarchyToolbarsDockAreaBottom; } set { hierarchyToolbarsDockAreaBottom = value; } }
-		private UltraToolbarsManager c { get { return hierarchyTBManager; } }
 		// Set while AddDocument fills a document's nodes, so their check events are not taken as
 		// the user's (l); when set, AddDocument leaves the document's nodes empty (m).
 		private bool l;

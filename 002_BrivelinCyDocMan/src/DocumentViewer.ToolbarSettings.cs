@@ -31,8 +31,8 @@ namespace Brivelin.CyDocMan
                     n = eToolBarSetting.Disable;
                 }
                 // Looks the tool up by key, so the key must match the tool defined in toolbar
-                // manager c.
-                SetTBTool3DView(c.Tools["NewViewportToolbarsTool"], n);
+                // manager ultraToolbarsManager.
+                SetTBTool3DView(ultraToolbarsManager.Tools["NewViewportToolbarsTool"], n);
             }
             catch (Exception ex)
             {

@@ -356,7 +356,7 @@ namespace Brivelin.CyDocMan
             ultraTree.Nodes.Clear();
 
             // Ensure that we do not have these tools visible
-            foreach (UltraToolbar utb in c.Toolbars)
+            foreach (UltraToolbar utb in ultraToolbarsManager.Toolbars)
             {
                 // Every toolbar except "CoreOperations" is hidden on each rebuild.
                 if (utb.Key != "CoreOperations")
