@@ -251,7 +251,7 @@ namespace Brivelin.CyDocMan
 
 		private void Node_Checked(object sender, NodeEventArgs e)
 		{
-			if (l || m_loopGuard) return;
+			if (m_addingDocument || m_loopGuard) return;
 			RaiseBeforeCheck(sender, e);
 		}
 

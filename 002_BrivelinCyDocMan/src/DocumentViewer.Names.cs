@@ -19,9 +19,9 @@ namespace Brivelin.CyDocMan
 		private UltraToolbarsDockArea rightDockingArea { get { return hierarchyToolbarsDockAreaRight; } set { hierarchyToolbarsDockAreaRight = value; } }
 		private UltraToolbarsDockArea lowerDockingArea { get { return hierarchyToolbarsDockAreaBottom; } set { hierarchyToolbarsDockAreaBottom = value; } }
 		// Set while AddDocument fills a document's nodes, so their check events are not taken as
-		// the user's (l); when set, AddDocument leaves the document's nodes empty (m).
-		private bool l;
-		private bool m;
+		// the user's (m_addingDocument); when set, AddDocument leaves the document's nodes empty (m_omitAddDocument).
+		private bool m_addingDocument;
+		private bool m_omitAddDocument;
 		// Raised while the foil checks are rebuilt from the active view, so the check handlers
 		// fired by the rebuild leave it alone (m_loopGuard); when set, the rebuild is left out
 		// (m_omitUpdate, set by no file of this version).
@@ -29,6 +29,6 @@ namespace Brivelin.CyDocMan
 		private bool m_omitUpdate;
 		// The new-view tools' setting (2D and 3D merged, OnLayoutChanged); building and layer nodes
 		// show while it is visible.
-		private Brivelin.CyCore.Settings.eToolBarSetting n = Brivelin.CyCore.Settings.eToolBarSetting.visible;
+		private Brivelin.CyCore.Settings.eToolBarSetting m_newViewSetting = Brivelin.CyCore.Settings.eToolBarSetting.visible;
 	}
 }

@@ -20,19 +20,19 @@ namespace Brivelin.CyDocMan
         {
             try
             {
-                // Shows only when both are Show. Either one being Deactivate wins. Otherwise n
+                // Shows only when both are Show. Either one being Deactivate wins. Otherwise m_newViewSetting
                 // keeps the value it had before.
                 if (ToolBarSettings.WindowsBar.new2DView == eToolBarSetting.visible && ToolBarSettings.WindowsBar.new3DView == eToolBarSetting.visible)
                 {
-                    n = eToolBarSetting.visible;
+                    m_newViewSetting = eToolBarSetting.visible;
                 }
                 else if (ToolBarSettings.WindowsBar.new2DView == eToolBarSetting.Disable || ToolBarSettings.WindowsBar.new3DView == eToolBarSetting.Disable)
                 {
-                    n = eToolBarSetting.Disable;
+                    m_newViewSetting = eToolBarSetting.Disable;
                 }
                 // Looks the tool up by key, so the key must match the tool defined in toolbar
                 // manager ultraToolbarsManager.
-                SetTBTool3DView(ultraToolbarsManager.Tools["NewViewportToolbarsTool"], n);
+                SetTBTool3DView(ultraToolbarsManager.Tools["NewViewportToolbarsTool"], m_newViewSetting);
             }
             catch (Exception ex)
             {

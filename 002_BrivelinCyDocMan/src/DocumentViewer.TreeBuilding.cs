@@ -130,7 +130,7 @@ namespace Brivelin.CyDocMan
             AddBaseObject(dwgNode, true, (Image)ResourceHelper.LoadBitmap("GroupObjectPlus.png"), group, DefaultableBoolean.True);
             // Layer nodes are still built when the toolbar setting is off, only hidden, so turning
             // it on needs no rebuild.
-            if (this.n != Settings.eToolBarSetting.visible)
+            if (this.m_newViewSetting != Settings.eToolBarSetting.visible)
                 dwgNode.Visible = false;
             else dwgNode.Visible = true;
             dwgNode.CheckedState = CheckState.Checked;
@@ -230,7 +230,7 @@ namespace Brivelin.CyDocMan
                 envNode = ftNode.Nodes.Add(s, building.Props.ObjectName);
 
             AddBaseObject(envNode, true, (Image)ResourceHelper.LoadBitmap("BuildingPlus.png"), building, DefaultableBoolean.True);
-            if (n != Settings.eToolBarSetting.visible)
+            if (m_newViewSetting != Settings.eToolBarSetting.visible)
                 envNode.Visible = false;
             else envNode.Visible = true;
 
@@ -248,7 +248,7 @@ namespace Brivelin.CyDocMan
         {
             // When this test is true the document is not filled; its root node, if already added,
             // stays empty.
-            if (m == true)
+            if (m_omitAddDocument == true)
                 return;            
 
             if (doc == null) return;
@@ -266,7 +266,7 @@ namespace Brivelin.CyDocMan
 
             // Set the dirty flag so that we don't react to the AfterCheck events trying to make the
             // Document active.
-            l = true;
+            m_addingDocument = true;
 
             // Buildings are added first so they appear above the foil shell and the view nodes.
             foreach (BBuilding building in env.Buildings)
@@ -305,7 +305,7 @@ namespace Brivelin.CyDocMan
             SelectActiveFoil(null, dwgRootNode);
 
             // Set the dirty bit back to false
-            l = false;
+            m_addingDocument = false;
             // The argument passed with EndUpdate must stay matched with the BeginUpdate above. An
             // early return between the two would leave the tree in update mode.
             ultraTree.EndUpdate(true);
@@ -317,7 +317,7 @@ namespace Brivelin.CyDocMan
         /// <param name="doc">The document to add</param>
         private void AddDocumentNode(Document doc)
         {
-            l = true;
+            m_addingDocument = true;
             UltraTreeNode docNode = ultraTree.Nodes.Add(doc.DocumentGuid.ToString(), doc.DocumentName);
             docNode.Override.LabelEdit = DefaultableBoolean.True;
             // The tag is set before AddDocument runs, because the child builders read the Document
@@ -325,7 +325,7 @@ namespace Brivelin.CyDocMan
             docNode.Tag = doc;
             this.AddDocument(doc);
             UpdateViewerState();
-            l = false;
+            m_addingDocument = false;
         }
 
         /// <summary>
