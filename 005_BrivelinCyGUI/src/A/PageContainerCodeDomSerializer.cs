@@ -16,11 +16,11 @@ namespace A
     /// CodeDOM serializer that first emits the base type's statements, then adds one call per page
     /// node that attaches the node's dialog page at the node's index.
     /// </summary>
-    class TQ : CodeDomSerializer
+    class PageContainerCodeDomSerializer : CodeDomSerializer
     {
-        #region TQ 构造和析构
+        #region PageContainerCodeDomSerializer 构造和析构
 
-        public TQ()
+        public PageContainerCodeDomSerializer()
         {
 
         }
