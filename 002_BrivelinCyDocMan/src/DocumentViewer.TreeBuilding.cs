@@ -90,7 +90,7 @@ namespace Brivelin.CyDocMan
             else
             {
                 // Views of any other kind use the form's icon scaled to 16x16.
-                image = new Bitmap((Image)view.ViewMap.ViewForm.Icon.ToBitmap(), 16, 16);
+                image = new Bitmap(view.ViewMap.ViewForm.Icon.ToBitmap(), 16, 16);
                 newNode.LeftImages.Add(image);
             }
 
@@ -127,7 +127,7 @@ namespace Brivelin.CyDocMan
 
             UltraTreeNode dwgNode = groupNode.Nodes.Add(s, group.Name);
 
-            AddBaseObject(dwgNode, true, (Image)ResourceHelper.LoadBitmap("GroupObjectPlus.png"), group, DefaultableBoolean.True);
+            AddBaseObject(dwgNode, true, ResourceHelper.LoadBitmap("GroupObjectPlus.png"), group, DefaultableBoolean.True);
             // Layer nodes are still built when the toolbar setting is off, only hidden, so turning
             // it on needs no rebuild.
             if (this.m_newViewSetting != Settings.eToolBarSetting.visible)
@@ -171,7 +171,7 @@ namespace Brivelin.CyDocMan
             else
                 storyNode = envNode.Nodes.Add(s, story.Props.ObjectName);
 
-            AddBaseObject(storyNode, true, (Image)ResourceHelper.LoadBitmap("StoryPlus.png"), story, DefaultableBoolean.True);
+            AddBaseObject(storyNode, true, ResourceHelper.LoadBitmap("StoryPlus.png"), story, DefaultableBoolean.True);
 
             // Null entries in the foil list are skipped rather than producing empty nodes.
             foreach (BFoil foil in story.Foils.BaseObjectList)
@@ -200,7 +200,7 @@ namespace Brivelin.CyDocMan
             else
                 roomNode = envNode.Nodes.Add(s, room.Props.ObjectName);
 
-            AddBaseObject(roomNode, true, (Image)ResourceHelper.LoadBitmap("RoomPlus.png"), room, DefaultableBoolean.True);
+            AddBaseObject(roomNode, true, ResourceHelper.LoadBitmap("RoomPlus.png"), room, DefaultableBoolean.True);
         }
 
         /// <summary>
@@ -229,7 +229,7 @@ namespace Brivelin.CyDocMan
             else
                 envNode = ftNode.Nodes.Add(s, building.Props.ObjectName);
 
-            AddBaseObject(envNode, true, (Image)ResourceHelper.LoadBitmap("BuildingPlus.png"), building, DefaultableBoolean.True);
+            AddBaseObject(envNode, true, ResourceHelper.LoadBitmap("BuildingPlus.png"), building, DefaultableBoolean.True);
             if (m_newViewSetting != Settings.eToolBarSetting.visible)
                 envNode.Visible = false;
             else envNode.Visible = true;
@@ -285,7 +285,7 @@ namespace Brivelin.CyDocMan
             dwgRootNode.Expanded = true;
 
             // Add the view root node
-            UltraTreeNode viewRootNode = dwgRootNode.Nodes.Add(doc.DocumentGuid.ToString() + "VIEWS", (string)ResourceHelper.GetString("DV_Views"));
+            UltraTreeNode viewRootNode = dwgRootNode.Nodes.Add(doc.DocumentGuid.ToString() + "VIEWS", ResourceHelper.GetString("DV_Views"));
             // Tagged with the views collection rather than a BaseObject, so GetTreeNode lookups by
             // element never match this node.
             viewRootNode.Tag = doc.Views;
