@@ -16,9 +16,9 @@ namespace Brivelin.CyDocMan
 	/// </summary>
 	public partial class DocumentViewer
 	{
-		// Node colours: shown (p), hidden (o), a disabled foil shell, the active view's node.
-		private static readonly Color p = SystemColors.ControlText;
-		private static readonly Color o = SystemColors.GrayText;
+		// Node colours: shown (clShown), hidden (clHidden), a disabled foil shell, the active view's node.
+		private static readonly Color clShown = SystemColors.ControlText;
+		private static readonly Color clHidden = SystemColors.GrayText;
 		private static readonly Color clDisabled = SystemColors.GrayText;
 		private static readonly Color ViewActiveColor = Color.Blue;
 
@@ -37,7 +37,7 @@ namespace Brivelin.CyDocMan
 			TreeNodesCollection siblings = node.Parent != null ? node.Parent.Nodes : node.Control?.Nodes;
 			if (siblings != null)
 				foreach (UltraTreeNode n in siblings)
-					if (n.Override.NodeAppearance.ForeColor == ViewActiveColor) n.Override.NodeAppearance.ForeColor = p;
+					if (n.Override.NodeAppearance.ForeColor == ViewActiveColor) n.Override.NodeAppearance.ForeColor = clShown;
 			node.Override.NodeAppearance.ForeColor = ViewActiveColor;
 		}
 

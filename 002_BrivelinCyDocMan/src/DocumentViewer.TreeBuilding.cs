@@ -569,13 +569,13 @@ namespace Brivelin.CyDocMan
             if (checkState == true)
             {
                 // Display as the active node.
-                node.Override.NodeAppearance.ForeColor = p;
+                node.Override.NodeAppearance.ForeColor = clShown;
                 
             }
             else
             {
                 // Display as a non-active node.
-                node.Override.NodeAppearance.ForeColor = o;
+                node.Override.NodeAppearance.ForeColor = clHidden;
             }
         }
 
