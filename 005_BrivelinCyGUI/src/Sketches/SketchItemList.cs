@@ -451,7 +451,7 @@ namespace Brivelin.CyGUI.Sketches
 		{
 			if (collection == null) throw new Brivelin.PrilaZo.BaseArgumentNullException("collection");
 
-			return new GA(collection._data);
+			return new ReadOnlyList(collection._data);
 		}
 
 		#endregion
@@ -725,15 +725,15 @@ namespace Brivelin.CyGUI.Sketches
 
 		#endregion
 
-		#region GA(enericALGList) - Subclass
+		#region ReadOnlyList - Subclass
 
 		/// <summary>
 		/// Read-only view over a shared Data: every mutating member throws, and reads go to the
 		/// base class.
 		/// </summary>
-		private sealed class GA : SketchItemList
+		private sealed class ReadOnlyList : SketchItemList
 		{
-			public GA(Data data) : base(data)
+			public ReadOnlyList(Data data) : base(data)
 			{
 			}
 
@@ -813,7 +813,7 @@ namespace Brivelin.CyGUI.Sketches
 			{
 				// Wraps the base clone's new Data, so the read-only copy no longer follows the
 				// source list.
-				return new GA(((SketchItemList)base.Clone())._data);
+				return new ReadOnlyList(((SketchItemList)base.Clone())._data);
 			}
 
 			public override void Insert(int index, SketchItem value)
