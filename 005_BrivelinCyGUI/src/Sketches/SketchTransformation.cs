@@ -11,11 +11,11 @@ namespace Brivelin.CyGUI.Sketches {
   /// </summary>
   public class SketchTransformation {
     /// <summary>
-    /// Pixel = metric * L + P horizontally and metric * M + T vertically. M carries the sign flip
+    /// Pixel = metric * scaleX + offsetX horizontally and metric * scaleY + offsetY vertically. scaleY carries the sign flip
     /// between Y-up and Y-down.
     /// </summary>
-    private double L, M;
-    private double P, T;
+    private double scaleX, scaleY;
+    private double offsetX, offsetY;
 
     /// <summary>
     ///   Construct a new sketch transformation instance and calculate 
@@ -27,10 +27,10 @@ namespace Brivelin.CyGUI.Sketches {
     /// <param name="ocMax">max vertex of local bounding box of the sketch.</param>
     /// <param name="distorted">preserve aspect ratio or not.</param>
     public SketchTransformation(Rectangle viewRect, Vector2 ocMin, Vector2 ocMax, bool distorted) {
-      L = 1;
-      M = -1;
-      P = 0;
-      T = 0;
+      scaleX = 1;
+      scaleY = -1;
+      offsetX = 0;
+      offsetY = 0;
       
       Construct(viewRect, ocMin, ocMax, distorted);
     }
@@ -39,17 +39,17 @@ namespace Brivelin.CyGUI.Sketches {
     /// Default mapping: one pixel per unit, metric origin at pixel (0,0), Y flipped.
     /// </summary>
     public SketchTransformation() {
-      L = 1;
-      M = -1;
-      P = 0;
-      T = 0;
+      scaleX = 1;
+      scaleY = -1;
+      offsetX = 0;
+      offsetY = 0;
     }
     
     public SketchTransformation(SketchTransformation copy) {
-      L = copy.L;
-      M = copy.M;
-      P = copy.P;
-      T = copy.T;
+      scaleX = copy.scaleX;
+      scaleY = copy.scaleY;
+      offsetX = copy.offsetX;
+      offsetY = copy.offsetY;
     }
 
     public void Construct(Rectangle viewRect, Vector2 ocMin, Vector2 ocMax, bool distorted) {
@@ -68,42 +68,42 @@ namespace Brivelin.CyGUI.Sketches {
       double xc = viewRect.Width / 2.0;
       double yc = viewRect.Height / 2.0;
 
-      L = distorted ? w / dx : scale;
-      M = distorted ? -h / dy : -scale;
-      P = -xmid * L + xc;
-      T = -ymid * M + yc;
+      scaleX = distorted ? w / dx : scale;
+      scaleY = distorted ? -h / dy : -scale;
+      offsetX = -xmid * scaleX + xc;
+      offsetY = -ymid * scaleY + yc;
    }
 
 
     public void ZoomFactor(double zoomFactor, Rectangle viewRect) {
-      // Read the metric point under the view centre before L and M change, then rebuild P and T so
+      // Read the metric point under the view centre before scaleX and scaleY change, then rebuild offsetX and offsetY so
       // that point stays centred.
       Vector2 offset = DCtoViewManC(new Vector2(viewRect.Width / 2.0, viewRect.Height / 2.0));
 
-      L *= zoomFactor;
-      M *= zoomFactor;
-      P = -offset.x * L + viewRect.Width / 2.0;
-      T = offset.y * -M + viewRect.Height / 2.0; 
+      scaleX *= zoomFactor;
+      scaleY *= zoomFactor;
+      offsetX = -offset.x * scaleX + viewRect.Width / 2.0;
+      offsetY = offset.y * -scaleY + viewRect.Height / 2.0; 
     }
 
     public void SetZoomFactor(Vector2 offset, double scaleFactor) {
-      L *= scaleFactor;
-      M *= scaleFactor;
+      scaleX *= scaleFactor;
+      scaleY *= scaleFactor;
       // The result is scaleFactor * (pixel - offset): the pixel at offset moves to (0,0), and
       // everything is scaled about it.
-      P *= scaleFactor;
-      T *= scaleFactor;
-      P -= offset.x * scaleFactor;
-      T -= offset.y * scaleFactor;
+      offsetX *= scaleFactor;
+      offsetY *= scaleFactor;
+      offsetX -= offset.x * scaleFactor;
+      offsetY -= offset.y * scaleFactor;
     }
 
     public void PanStepX(int PanStep) {
       // Moves all drawn content PanStep pixels left; PanStepY moves it up.
-      P -= PanStep;
+      offsetX -= PanStep;
     }
 
     public void PanStepY(int PanStep) {
-      T -= PanStep;
+      offsetY -= PanStep;
     }
 
     /// <summary>
@@ -112,11 +112,11 @@ namespace Brivelin.CyGUI.Sketches {
     /// <param name="pixPoint">a pixel point</param>
     /// <returns>the same point in metric coordinates</returns>
     public Vector2 DCtoViewManC(Point pixPoint) {
-      // Inverse of pixel = metric * L + P, that is (pixel - P) / L. L and M must be nonzero.
-      double dflx = 1.0 / L;
-      double dfly = 1.0 / M;
-      double x = pixPoint.X * dflx - dflx * P;
-      double y = pixPoint.Y * dfly - dfly * T;
+      // Inverse of pixel = metric * scaleX + offsetX, that is (pixel - offsetX) / scaleX. scaleX and scaleY must be nonzero.
+      double dflx = 1.0 / scaleX;
+      double dfly = 1.0 / scaleY;
+      double x = pixPoint.X * dflx - dflx * offsetX;
+      double y = pixPoint.Y * dfly - dfly * offsetY;
       return new Vector2(x, y);
     }
 
@@ -124,17 +124,17 @@ namespace Brivelin.CyGUI.Sketches {
     /// cf. DCtoViewManC(Point)
     /// </summary>
     public Vector2 DCtoViewManC(Vector2 pixPoint) {
-      double dflx = 1.0 / L;
-      double dfly = 1.0 / M;
-      return new Vector2(pixPoint.x * dflx - dflx * P, pixPoint.y * dfly - dfly * T);
+      double dflx = 1.0 / scaleX;
+      double dfly = 1.0 / scaleY;
+      return new Vector2(pixPoint.x * dflx - dflx * offsetX, pixPoint.y * dfly - dfly * offsetY);
     }
 
     /// <summary>
     /// Reverse of DCtoViewManC.
     /// </summary>
     public Point ViewManCtoDC(Vector2 ocPoint) {
-      double xDouble = ocPoint.x * L + P;
-      double yDouble = ocPoint.y * M + T;
+      double xDouble = ocPoint.x * scaleX + offsetX;
+      double yDouble = ocPoint.y * scaleY + offsetY;
       // Rounding makes a round trip through DCtoViewManC exact only to within half a pixel.
       return new Point(Util.RoundToInt(xDouble), Util.RoundToInt(yDouble));
     }
@@ -143,7 +143,7 @@ namespace Brivelin.CyGUI.Sketches {
     /// Scale factor applied to OADBMS-x-values to get DC-x-values, always positive.
     /// </summary>
     public double ScaleX {
-      get { return L; }
+      get { return scaleX; }
     }
 
     /// <summary>
@@ -151,24 +151,24 @@ namespace Brivelin.CyGUI.Sketches {
     /// to convert between the different Y-up (OADBMS) and Y-down (DC) conventions. 
     /// </summary>
     public double ScaleY {
-      get { return M; }
+      get { return scaleY; }
     }
 
     /// <summary>
     /// X-Offset applied to OADBMS to get DC-points (DC = (OADBMS * Scale) + Offset).
     /// </summary>
     public int OffsetX {
-      get { return Util.RoundToInt(P); }
+      get { return Util.RoundToInt(offsetX); }
       // Setting drops any fractional offset left by Construct or zooming.
-      set { P = value; }
+      set { offsetX = value; }
     }
 
     /// <summary>
     /// Y-Offset applied to OADBMS to get DC-points (DC = (OADBMS * Scale) + Offset).
     /// </summary>
     public int OffsetY {
-      get { return Util.RoundToInt(T); }
-      set { T = value; }
+      get { return Util.RoundToInt(offsetY); }
+      set { offsetY = value; }
     }
   } // class SketchTransformation
 } //namespace
