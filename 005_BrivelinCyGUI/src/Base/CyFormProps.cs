@@ -27,17 +27,17 @@ namespace Brivelin.CyGUI.Base
         private bool visible;
 
         /// <summary>
-        /// L is the minimum normal height and M the minimum normal width, both in pixels. They are
+        /// MinNormalHeight is the minimum normal height and MinNormalWidth the minimum normal width, both in pixels. They are
         /// applied by Validate.
         /// </summary>
-        private const int L = 100;
-        private const int M = 100;
+        private const int MinNormalHeight = 100;
+        private const int MinNormalWidth = 100;
         /// <summary>
-        /// P and T are the horizontal and vertical offsets added to the stored corner before it is
+        /// ProbeOffsetX and ProbeOffsetY are the horizontal and vertical offsets added to the stored corner before it is
         /// tested against the validation area.
         /// </summary>
-        private const int P = 10;
-        private const int T = 10;
+        private const int ProbeOffsetX = 10;
+        private const int ProbeOffsetY = 10;
 
         // Constructors
 
@@ -52,7 +52,7 @@ namespace Brivelin.CyGUI.Base
             this.formNormalHeight = 0;
             this.formIconizedLeft = 0;
             this.formIconizedTop = 0;
-            // A fresh instance has zero size and position. Validate raises the size to L by M once
+            // A fresh instance has zero size and position. Validate raises the size to MinNormalHeight by MinNormalWidth once
             // the state is normal.
             this.formState = FormWindowState.Normal;
             this.visible = true;
@@ -265,8 +265,8 @@ namespace Brivelin.CyGUI.Base
                 // The minimum size is enforced only in the normal state. A minimized window keeps
                 // whatever normal size was saved, even zero, until Validate runs again while the
                 // state is normal.
-                this.formNormalHeight = Util.Max(this.formNormalHeight, L);
-                this.formNormalWidth = Util.Max(this.formNormalWidth, M);
+                this.formNormalHeight = Util.Max(this.formNormalHeight, MinNormalHeight);
+                this.formNormalWidth = Util.Max(this.formNormalWidth, MinNormalWidth);
             }
 
             // Si on n'a pas validé d'espace
@@ -277,15 +277,15 @@ namespace Brivelin.CyGUI.Base
             Point pointOrigine;
             if (this.formState == FormWindowState.Minimized)
             {
-                // The probe point lies P and T pixels inside the stored corner. A window whose
+                // The probe point lies ProbeOffsetX and ProbeOffsetY pixels inside the stored corner. A window whose
                 // corner sits just off the area, for example at left -5, top 20 inside an area
                 // starting at 0,0, is therefore moved, because its probe point is 5,30. A corner
                 // exactly on the area edge gives a probe point inside, so it is kept.
-                pointOrigine = new Point(this.formIconizedLeft + P, this.formIconizedTop + T);
+                pointOrigine = new Point(this.formIconizedLeft + ProbeOffsetX, this.formIconizedTop + ProbeOffsetY);
             }
             else
             {
-                pointOrigine = new Point(this.formNormalLeft + P, this.formNormalTop + T);
+                pointOrigine = new Point(this.formNormalLeft + ProbeOffsetX, this.formNormalTop + ProbeOffsetY);
             }
 
             // Si le boundsRect ne contient pas le point d'origne... on le repositionne
