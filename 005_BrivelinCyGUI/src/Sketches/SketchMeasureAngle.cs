@@ -11,7 +11,7 @@ namespace Brivelin.CyGUI.Sketches
 	public class SketchMeasureAngle : SketchMeasureLength
 	{
 		private readonly Vector2 position;
-		private double dz;
+		private double angleDegrees;
 		private double rotation;
 		private readonly Unit unit;
 		private int lineLength = 20;
@@ -19,11 +19,11 @@ namespace Brivelin.CyGUI.Sketches
 		private Vector2 offset = new Vector2();
 
 		/// <summary>
-		/// The angle is taken in radians and stored in dz as degrees.
+		/// The angle is taken in radians and stored in angleDegrees as degrees.
 		/// </summary>
 		public SketchMeasureAngle(ISketchDynamic parentSketch, Vector2 position, double angle) : base(parentSketch)
 		{
-			dz = Util.RadiansToDegrees(angle);
+			angleDegrees = Util.RadiansToDegrees(angle);
 			this.position = (Vector2)position.Clone();
 
 			lineProps.LineColor = Color.Red;
@@ -34,9 +34,9 @@ namespace Brivelin.CyGUI.Sketches
 
 		public override object Clone()
 		{
-			// The constructor converts dz again as if it were radians. CopyValues then overwrites
-			// dz with the stored degrees, so the clone ends with the same angle.
-			SketchMeasureAngle clone = new SketchMeasureAngle(parent, position, dz);
+			// The constructor converts angleDegrees again as if it were radians. CopyValues then overwrites
+			// angleDegrees with the stored degrees, so the clone ends with the same angle.
+			SketchMeasureAngle clone = new SketchMeasureAngle(parent, position, angleDegrees);
 			CopyValues(clone);
 
 			return clone;
@@ -63,10 +63,10 @@ namespace Brivelin.CyGUI.Sketches
 			switch (direction)
 			{
 				case MoveDirection.Left:
-					arcStart.Rotate(arcCenter, Util.DegreesToRadians(dz));
+					arcStart.Rotate(arcCenter, Util.DegreesToRadians(angleDegrees));
 					break;
 				default:
-					arcStart.Rotate(arcCenter, Util.DegreesToRadians(-dz));
+					arcStart.Rotate(arcCenter, Util.DegreesToRadians(-angleDegrees));
 					break;
 			}
 
@@ -99,7 +99,7 @@ namespace Brivelin.CyGUI.Sketches
 			int y = point0.Y - arcSize;
 
 			int sign = 1;
-			if (dz < 0)
+			if (angleDegrees < 0)
 			{
 				sign = -1;
 			}
@@ -107,14 +107,14 @@ namespace Brivelin.CyGUI.Sketches
 			if (direction == MoveDirection.Left)
 			{
 				// GDI+ arc angles are in degrees, clockwise from the x axis. The start is offset
-				// by 10 and the sweep grows by 15 so the arc overshoots both arms. With dz 45 in
+				// by 10 and the sweep grows by 15 so the arc overshoots both arms. With angleDegrees 45 in
 				// the default direction: start -55, sweep 60. The arc radius is 0.8 × lineLength,
 				// 16 for the default 20.
-				g.DrawArc(p, x, y, arcSize * 2, arcSize * 2, (int)dz - 10 * -sign, -(int)dz + 15 * -sign);
+				g.DrawArc(p, x, y, arcSize * 2, arcSize * 2, (int)angleDegrees - 10 * -sign, -(int)angleDegrees + 15 * -sign);
 			}
 			else
 			{
-				g.DrawArc(p, x, y, arcSize * 2, arcSize * 2, 0 - (int)dz - 10 * sign, (int)dz + 15 * sign);
+				g.DrawArc(p, x, y, arcSize * 2, arcSize * 2, 0 - (int)angleDegrees - 10 * sign, (int)angleDegrees + 15 * sign);
 			}
 
 			g.Transform = m;
@@ -125,14 +125,14 @@ namespace Brivelin.CyGUI.Sketches
 
 			// draw text label
 
-			double tAngle = Math.Abs(Util.Round(dz, unit.PresentationDescription.DecimalPlaces));
+			double tAngle = Math.Abs(Util.Round(angleDegrees, unit.PresentationDescription.DecimalPlaces));
 
 			String text;
-			// In radians mode the raw signed dz is converted. Degrees mode shows the absolute
+			// In radians mode the raw signed angleDegrees is converted. Degrees mode shows the absolute
 			// rounded value.
 			if (unit.PresentationDescription.Name == Constants.DEGREES_RADIANS)
 			{
-				tAngle = Util.Round(Util.DegreesToRadians(dz), unit.PresentationDescription.DecimalPlaces);
+				tAngle = Util.Round(Util.DegreesToRadians(angleDegrees), unit.PresentationDescription.DecimalPlaces);
 				text = tAngle.ToString() + " rad"; // radians
 			}
 			else
@@ -225,7 +225,7 @@ namespace Brivelin.CyGUI.Sketches
 				return;
 			}
 
-			c.dz = dz;
+			c.angleDegrees = angleDegrees;
 			c.rotation = rotation;
 			c.lineLength = lineLength;
 		}
