@@ -81,9 +81,9 @@ namespace Brivelin.CyGUI.Sketches
 			Matrix my = new Matrix();
 			// Rotates about point0: move to the origin, rotate by rotation degrees, move back. The
 			// matrix replaces g.Transform rather than combining with it.
-			my.Translate(-point0.X, (float)-point0.Y, MatrixOrder.Append);
+			my.Translate(-point0.X, -point0.Y, MatrixOrder.Append);
 			my.Rotate((float)rotation, MatrixOrder.Append);
-			my.Translate(point0.X, (float)point0.Y, MatrixOrder.Append);
+			my.Translate(point0.X, point0.Y, MatrixOrder.Append);
 
 			g.Transform = my;
 
