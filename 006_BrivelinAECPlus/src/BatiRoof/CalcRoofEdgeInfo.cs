@@ -67,7 +67,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                 var platePN = new Vector3(0d, 0d, 1d);
 
-                var blockList = new List<A.BL>();
+                var blockList = new List<A.EdgeMatchSurface>();
                 foreach (var roof in roofLayerList)
                 {
                     var polyEnu = roof.GetRoofPolygons().GetEnumerator();
@@ -77,7 +77,7 @@ namespace Brivelin.AECPlus.BatiRoof
                         {
                             var s = (GarmeZoSurface)polyEnu.Current;
                             var planePn = s.Crease.ComputeMatrix().MultNormalNotNormalize(platePN);
-                            var bl = new A.BL(s.Crease.IsVerge, s, planePn);
+                            var bl = new A.EdgeMatchSurface(s.Crease.IsVerge, s, planePn);
                             foreach (RayXYZ edgeRay in s.GetEdges(true).Rays)
                             {
                                 var edge = edgeRay.Tag as GarmeZoEdge;
@@ -87,7 +87,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 edge.Info.NeighbourSurface = null;
                                 edge.Info.IsActive = false;
                                 edge.Info.TypeID = 0;
-                                bl.L.Add(new A.LL(edge, edge.Info, edgeRay, bl));
+                                bl.Edges.Add(new A.EdgeMatchEdge(edge, edge.Info, edgeRay, bl));
                             }
                             blockList.Add(bl);
                         }
@@ -103,36 +103,36 @@ namespace Brivelin.AECPlus.BatiRoof
                 }
 
                 // 要素の設定
-                var refItem = new List<A.LL>();
+                var refItem = new List<A.EdgeMatchEdge>();
                 foreach (var bl in blockList)
                 {
-                    if (bl.ff) continue;
+                    if (bl.IsVerge) continue;
 
-                    foreach (var itemB in bl.L)
+                    foreach (var itemB in bl.Edges)
                     {
-                        if (itemB.fe) continue;
+                        if (itemB.IsMatched) continue;
                         var done = false;
-                        // itemB が属している BL は除く
+                        // itemB が属している EdgeMatchSurface は除く
                         foreach (var other in blockList)
                         {
-                            if (!done && !bl.Equals(other) && !other.ff)
+                            if (!done && !bl.Equals(other) && !other.IsVerge)
                             {
-                                foreach (var itemA in other.L)
+                                foreach (var itemA in other.Edges)
                                 {
-                                    if (itemA.fe) continue;
+                                    if (itemA.IsMatched) continue;
                                     if (IsOverlappingEdge(itemB, itemA))
                                     {
                                         done = true;
 
                                         // 向こうの面を記録する処理
                                         // itemB
-                                        itemB.fc.NeighbourEdge = itemA.fb;
-                                        itemB.fc.NeighbourSurface = itemA.fc.ParentSurface;
-                                        itemB.fe = true;
+                                        itemB.Info.NeighbourEdge = itemA.Edge;
+                                        itemB.Info.NeighbourSurface = itemA.Info.ParentSurface;
+                                        itemB.IsMatched = true;
 
                                         // itemA
-                                        itemA.fc.NeighbourEdge = itemB.fb;
-                                        itemA.fc.NeighbourSurface = itemB.fc.ParentSurface;
+                                        itemA.Info.NeighbourEdge = itemB.Edge;
+                                        itemA.Info.NeighbourSurface = itemB.Info.ParentSurface;
 
                                         // 方向チェックとタイプチェック
                                         DetermineEdgeType(itemB, itemA);
@@ -140,11 +140,11 @@ namespace Brivelin.AECPlus.BatiRoof
                                         // The pair shares the type worked out from itemB's side,
                                         // and both edges are marked as done so neither is matched
                                         // again.
-                                        itemA.fc.TypeID = itemB.fc.TypeID;
-                                        itemA.fe = true;
+                                        itemA.Info.TypeID = itemB.Info.TypeID;
+                                        itemA.IsMatched = true;
 
                                         // 向こうの面の方向プロパティを持たせる
-                                        itemB.M = itemA.fd;
+                                        itemB.MatchedRay = itemA.Ray;
 
                                         // 再計算用に
                                         refItem.Add(itemB);
@@ -156,16 +156,16 @@ namespace Brivelin.AECPlus.BatiRoof
                         if (!done)
                         {
                             // 対になる辺が無い場合、他の面の上に乗っている辺かを調べる
-                            if (itemB.fc.TypeID == 0)
+                            if (itemB.Info.TypeID == 0)
                             {
                                 foreach (var other in blockList)
                                 {
-                                    if (!bl.Equals(other) && (!other.ff))
+                                    if (!bl.Equals(other) && (!other.IsVerge))
                                     {
-                                        if (!other.fg.IsHole && IsEdgeOnSurface(bl, other, itemB))
+                                        if (!other.Surface.IsHole && IsEdgeOnSurface(bl, other, itemB))
                                         {
                                             // コレ見つければ、処理終了でOK！
-                                            itemB.fc.NeighbourSurface = other.fg;
+                                            itemB.Info.NeighbourSurface = other.Surface;
                                             DetermineEdgeType(itemB, null);
                                             done = true;
                                             break;
@@ -177,17 +177,17 @@ namespace Brivelin.AECPlus.BatiRoof
                         if (!done)
                         {
                             // itemB は、向かいに別面が存在しない処理
-                            if (itemB.fc.TypeID == 0)
+                            if (itemB.Info.TypeID == 0)
                             {
                                 DetermineEdgeType(itemB, null);
-                                if (itemB.fc.TypeID != 0)
+                                if (itemB.Info.TypeID != 0)
                                 {
                                     // A free edge on a hole surface (type 11) stays unmatched, so
                                     // later surfaces in the loop may still pair with it or find it
                                     // lying on them.
-                                    if (itemB.fc.TypeID != 11)
+                                    if (itemB.Info.TypeID != 11)
                                     {
-                                        itemB.fe = true;
+                                        itemB.IsMatched = true;
                                     }
                                 }
                             }
@@ -198,33 +198,33 @@ namespace Brivelin.AECPlus.BatiRoof
                 // 面の基準線の方向と辺の傾斜方向を比べて、タイプ1とタイプ2を補正する。
                 foreach (var bl in blockList)
                 {
-                    if (bl.ff) continue;
+                    if (bl.IsVerge) continue;
 
                     // Types 1 and 2 are corrected against the section baseline direction. A level
                     // free edge pointing against the baseline becomes 3, and a level joint
                     // pointing along it becomes 8. The ±0.01 band keeps perpendicular edges
                     // unchanged.
-                    var line = GetBaseLine(bl.fg);
+                    var line = GetBaseLine(bl.Surface);
                     var dirTemp = line.p2 - line.p1;
                     dirTemp.Normalize();
-                    foreach (var itemB in bl.L)
+                    foreach (var itemB in bl.Edges)
                     {
-                        switch (itemB.fc.TypeID)
+                        switch (itemB.Info.TypeID)
                         {
                             default:
                                 break;
                             case 1:
-                                var vectA = new Vector2(Vector3.Normalize(itemB.fd.Dir));
+                                var vectA = new Vector2(Vector3.Normalize(itemB.Ray.Dir));
                                 if (dirTemp.DotProduct(vectA) < -0.01)
                                 {
-                                    itemB.fc.TypeID = 3;
+                                    itemB.Info.TypeID = 3;
                                 }
                                 break;
                             case 2:
-                                var vectB = new Vector2(Vector3.Normalize(itemB.fd.Dir));
+                                var vectB = new Vector2(Vector3.Normalize(itemB.Ray.Dir));
                                 if (dirTemp.DotProduct(vectB) > 0.01)
                                 {
-                                    itemB.fc.TypeID = 8;
+                                    itemB.Info.TypeID = 8;
                                 }
                                 break;
                         }
@@ -254,7 +254,7 @@ namespace Brivelin.AECPlus.BatiRoof
         /// 対になる辺の端点が相手の面上にあれば、その座標に揃える。
         /// </summary>
         /// <param name="list">A.LLのIList</param>
-        private void AlignNeighbourEdges(IList<A.LL> list)
+        private void AlignNeighbourEdges(IList<A.EdgeMatchEdge> list)
         {
             double stateTolerance = 0.0000001;
 
@@ -262,8 +262,8 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                 try
                 {
-                    RayXYZ line = ll.fd;
-                    RayXYZ refLine = ll.M;
+                    RayXYZ line = ll.Ray;
+                    RayXYZ refLine = ll.MatchedRay;
                     double lambda = 0;
                     double refLambda = 0;
 
@@ -274,11 +274,11 @@ namespace Brivelin.AECPlus.BatiRoof
                     {
                         if (refLambda > 0.0000000001)
                         {
-                            var pt1 = ll.fb;
-                            var pt2 = ll.fb.NextEdge;
+                            var pt1 = ll.Edge;
+                            var pt2 = ll.Edge.NextEdge;
 
-                            var pt3 = ll.fc.NeighbourEdge;
-                            var pt4 = ll.fc.NeighbourEdge.NextEdge;
+                            var pt3 = ll.Info.NeighbourEdge;
+                            var pt4 = ll.Info.NeighbourEdge.NextEdge;
 
                             // The pair must run in opposite directions, with this edge's start
                             // meeting the neighbour's end and this edge's end meeting the
@@ -288,7 +288,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 if (pt2.GetDistanceTo(pt3) < directionTolerance)
                                 {
                                     var fLine = new Line3(pt4, pt3);
-                                    var fPlane = ((Poly3)ll.fb.Info.ParentSurface).GetPolygonPlane();
+                                    var fPlane = ((Poly3)ll.Edge.Info.ParentSurface).GetPolygonPlane();
                                     var dist1 = fPlane.GetDistance(fLine.p1);
                                     var dist2 = fPlane.GetDistance(fLine.p2);
 
@@ -307,7 +307,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                         }
                                     }
                                     fLine = new Line3(pt2, pt1);
-                                    fPlane = ((Poly3)ll.fb.Info.NeighbourSurface).GetPolygonPlane();
+                                    fPlane = ((Poly3)ll.Edge.Info.NeighbourSurface).GetPolygonPlane();
                                     dist1 = fPlane.GetDistance(fLine.p1);
                                     dist2 = fPlane.GetDistance(fLine.p2);
 
@@ -333,7 +333,7 @@ namespace Brivelin.AECPlus.BatiRoof
         /// <summary>
         /// 対になる辺のうち、長い方を有効にする。
         /// </summary>
-        private void SetActiveEdge(A.LL l1, A.LL l2)
+        private void SetActiveEdge(A.EdgeMatchEdge l1, A.EdgeMatchEdge l2)
         {
             if (l1 != null)
             {
@@ -341,22 +341,22 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     // The small allowance makes l1 win when the squared lengths are equal within
                     // 0.00001, so exactly one edge of an equal pair is active.
-                    if (l1.fd.Dir.LengthSquared > l2.fd.Dir.LengthSquared - 0.00001)
+                    if (l1.Ray.Dir.LengthSquared > l2.Ray.Dir.LengthSquared - 0.00001)
                     {
-                        l1.fc.IsActive = true;
-                        l2.fc.IsActive = false;
+                        l1.Info.IsActive = true;
+                        l2.Info.IsActive = false;
                     }
                     else
                     {
-                        l1.fc.IsActive = false;
-                        l2.fc.IsActive = true;
+                        l1.Info.IsActive = false;
+                        l2.Info.IsActive = true;
                     }
                     return;
                 }
             }
             if (l1 != null)
             {
-                l1.fc.IsActive = true;
+                l1.Info.IsActive = true;
             }
         }
 
@@ -403,11 +403,11 @@ namespace Brivelin.AECPlus.BatiRoof
         }
 
 
-        private bool IsEdgeOnSurface(A.BL ownBlock, A.BL otherBlock, A.LL l)
+        private bool IsEdgeOnSurface(A.EdgeMatchSurface ownBlock, A.EdgeMatchSurface otherBlock, A.EdgeMatchEdge l)
         {
-            Vector3 pt1 = new Vector3((Vector3)(l.fb));
-            Vector3 pt2 = l.fb.P2;
-            PlanePN iPlane = new PlanePN(((Poly3)(otherBlock.fg)).Points[0].Clone() as Vector3, otherBlock.fh.Clone() as Vector3);
+            Vector3 pt1 = new Vector3((Vector3)(l.Edge));
+            Vector3 pt2 = l.Edge.P2;
+            PlanePN iPlane = new PlanePN(((Poly3)(otherBlock.Surface)).Points[0].Clone() as Vector3, otherBlock.PlaneNormal.Clone() as Vector3);
 
             // The plane tolerance is capped at a third of the edge length so that very short edges
             // are not accepted by the absolute tolerance alone.
@@ -419,7 +419,7 @@ namespace Brivelin.AECPlus.BatiRoof
             if (iPlane.DistanceToPointAbs(pt2) > dis)
             { return false; }
 
-            Poly2 list = new Poly2((Poly3)otherBlock.fg);
+            Poly2 list = new Poly2((Poly3)otherBlock.Surface);
             // If the first endpoint lies on the boundary or outside, the midpoint is tested
             // instead of the second endpoint. In that case an edge ending on the boundary still
             // counts when its middle lies inside.
@@ -452,21 +452,21 @@ namespace Brivelin.AECPlus.BatiRoof
 
 
 
-        private bool IsOverlappingEdge(A.LL itemA, A.LL itemB)
+        private bool IsOverlappingEdge(A.EdgeMatchEdge itemA, A.EdgeMatchEdge itemB)
         {
             double acos = 0;
 
-            bool check = RayXYZ.LineAboutLine(itemA.fd, itemB.fd, directionTolerance, ref acos);
+            bool check = RayXYZ.LineAboutLine(itemA.Ray, itemB.Ray, directionTolerance, ref acos);
 
             if (check)
             {
-                var a = RayXYZ.GetLambdaPlumb(itemA.fd, itemB.fd.Org);
-                var b = RayXYZ.GetLambdaPlumb(itemA.fd, itemB.fd.End);
+                var a = RayXYZ.GetLambdaPlumb(itemA.Ray, itemB.Ray.Org);
+                var b = RayXYZ.GetLambdaPlumb(itemA.Ray, itemB.Ray.End);
                 // The parameters of the other edge's ends are measured along this edge's ray.
                 // Collinear edges only count as overlapping if they share more than the tolerance:
                 // both ends beyond the end of this edge, or both before its start, means they are
                 // merely collinear neighbours.
-                var min = itemA.fd.Dir.Length - directionTolerance;
+                var min = itemA.Ray.Dir.Length - directionTolerance;
                 if (a > min && b > min)
                 {
                     return false;       // 共線状態、合致せず！
@@ -484,12 +484,12 @@ namespace Brivelin.AECPlus.BatiRoof
         }
 
 
-        private bool IsSameDirection(A.BL first, A.BL second, double pointTolerance)
+        private bool IsSameDirection(A.EdgeMatchSurface first, A.EdgeMatchSurface second, double pointTolerance)
         {
             try
             {
-                Vector3 normalA = first.fh.Clone() as Vector3;
-                Vector3 normalB = second.fh.Clone() as Vector3;
+                Vector3 normalA = first.PlaneNormal.Clone() as Vector3;
+                Vector3 normalB = second.PlaneNormal.Clone() as Vector3;
 
                 // Only the horizontal parts of the normals are compared, after normalising them in
                 // xy. A normal with a near-zero horizontal part, such as that of a flat surface,
@@ -518,13 +518,13 @@ namespace Brivelin.AECPlus.BatiRoof
             }
         }
 
-        private double determineGableEaveAngle(A.LL l1, A.LL l2)
+        private double determineGableEaveAngle(A.EdgeMatchEdge l1, A.EdgeMatchEdge l2)
         {
-            GarmeZoSurface sf1 = l1.fc.ParentSurface;
-            GarmeZoSurface sf2 = l2.fc.ParentSurface;
+            GarmeZoSurface sf1 = l1.Info.ParentSurface;
+            GarmeZoSurface sf2 = l2.Info.ParentSurface;
 
-            Vector3 midPoint1 = l1.L.fh.Clone() as Vector3;
-            Vector3 midPoint2 = l2.L.fh.Clone() as Vector3;
+            Vector3 midPoint1 = l1.Block.PlaneNormal.Clone() as Vector3;
+            Vector3 midPoint2 = l2.Block.PlaneNormal.Clone() as Vector3;
             if (Util.Sqrt(midPoint1.x * midPoint1.x + midPoint1.y * midPoint1.y) < 0.00001) return NOT_TARGET_ANGLE;
             // The horizontal direction of the surface normal is turned into compass-like degrees
             // and shifted by 90, then wrapped into [0, 360). For example, a normal of (0, -1)
@@ -539,8 +539,8 @@ namespace Brivelin.AECPlus.BatiRoof
             if (((Poly3)sf1).Points.Count < 3) return NOT_TARGET_ANGLE;
             if (((Poly3)sf2).Points.Count < 3) return NOT_TARGET_ANGLE;
 
-            Vector3 pt1 = new Vector3((Vector3)l1.fb);
-            Vector3 pt2 = l1.fb.P2;
+            Vector3 pt1 = new Vector3((Vector3)l1.Edge);
+            Vector3 pt2 = l1.Edge.P2;
 
             // The endpoints are ordered low to high in z so that the local frame always starts at
             // the lower point. The side probes then refer to a consistent side whichever way the
@@ -629,12 +629,12 @@ namespace Brivelin.AECPlus.BatiRoof
         /// <param name="l1"></param>
         /// <param name="l2"></param>
         /// <returns></returns>
-        private bool DetermineEdgeType(A.LL l1, A.LL l2)
+        private bool DetermineEdgeType(A.EdgeMatchEdge l1, A.EdgeMatchEdge l2)
         {
             SetActiveEdge(l1, l2);
 
-            GarmeZoSurface sf1 = l1.fc.ParentSurface;
-            Vector3 dir = l1.fd.Dir;
+            GarmeZoSurface sf1 = l1.Info.ParentSurface;
+            Vector3 dir = l1.Ray.Dir;
             double nz = Util.Sqrt(dir.x * dir.x + dir.y * dir.y);
             // A vertical edge has no horizontal run, so no slope can be taken from it and its type
             // stays unset.
@@ -644,31 +644,31 @@ namespace Brivelin.AECPlus.BatiRoof
             double dd = dir.z / nz;
             double accTol = gradientEpsilon;
 
-            if (l1.fc.NeighbourSurface != null && l1.fc.NeighbourEdge != null)
+            if (l1.Info.NeighbourSurface != null && l1.Info.NeighbourEdge != null)
             {
-                if (!sf1.Equals(l1.fc.NeighbourSurface))
+                if (!sf1.Equals(l1.Info.NeighbourSurface))
                 {
-                    var sf2 = l2.fc.ParentSurface;
+                    var sf2 = l2.Info.ParentSurface;
                     // A level shared edge is type 5 when both surfaces slope the same way
                     // horizontally, and type 2 otherwise. A sloped shared edge is 6, or 8
                     // depending on the angle.
                     if (Util.Abs(dd) < accTol)
                     {
                         // 隣接面あり・水平・合せ軒状態だけど、面の形状が水平な辺で構成されていない
-                        if (IsSameDirection(l1.L, l2.L, 0.0001) == false)
+                        if (IsSameDirection(l1.Block, l2.Block, 0.0001) == false)
                         {
-                            l1.fc.TypeID = 2;
+                            l1.Info.TypeID = 2;
                         }
                         else
                         {
                             // 合せ軒
-                            l1.fc.TypeID = 5;
+                            l1.Info.TypeID = 5;
                         }
                     }
                     else
                     {
                         // 隣接面有り
-                        l1.fc.TypeID = 6;
+                        l1.Info.TypeID = 6;
                         // 方向を計算してのタイプ指定
                         double ang = determineGableEaveAngle(l1, l2);
 
@@ -678,7 +678,7 @@ namespace Brivelin.AECPlus.BatiRoof
                         // into type 8.
                         if ((ang < NOT_TARGET_ANGLE - 1) && (Util.Sin(ang * System.Math.PI / 180) < 0))
                         {
-                            l1.fc.TypeID = 8;
+                            l1.Info.TypeID = 8;
                         }
                     }
                     return true;
@@ -689,7 +689,7 @@ namespace Brivelin.AECPlus.BatiRoof
             // Edges that lie on a surface, with NeighbourSurface set but no NeighbourEdge, arrive
             // here and become 10 when level or 9 when sloped. Free edges become 1 or 4, or 11 on
             // hole surfaces.
-            if (l1.fc.NeighbourSurface == null)
+            if (l1.Info.NeighbourSurface == null)
             {
                 // 隣接面無し
                 if (Util.Abs(dd) < accTol)
@@ -697,22 +697,22 @@ namespace Brivelin.AECPlus.BatiRoof
                     if (!sf1.IsHole)
                     {
                         // 水平ケラバ分
-                        l1.fc.TypeID = 1;
+                        l1.Info.TypeID = 1;
                     }
                     else
                     {
-                        l1.fc.TypeID = 11;
+                        l1.Info.TypeID = 11;
                     }
                 }
                 else
                 {
                     if (!sf1.IsHole)
                     {
-                        l1.fc.TypeID = 4;
+                        l1.Info.TypeID = 4;
                     }
                     else
                     {
-                        l1.fc.TypeID = 11;
+                        l1.Info.TypeID = 11;
                     }
                 }
             }
@@ -720,11 +720,11 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                 if (Util.Abs(dd) < accTol)
                 {
-                    l1.fc.TypeID = 10;
+                    l1.Info.TypeID = 10;
                 }
                 else
                 {
-                    l1.fc.TypeID = 9;
+                    l1.Info.TypeID = 9;
                 }
             }
             return true;
