@@ -210,7 +210,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
 		}
 		#endregion
 		#region 板 roof surface plate
-		internal static Poly3List BuildSurfacePlates(A.JL type, Poly2List outSurPoly2, GarmeZoSurface roofSur, eVisibleSurfaceOptions options) {
+		internal static Poly3List BuildSurfacePlates(A.SurfacePlateKind type, Poly2List outSurPoly2, GarmeZoSurface roofSur, eVisibleSurfaceOptions options) {
 			try {
 				Poly3List rts = new Poly3List();
 				Matrix34 mat34 = roofSur.Crease.ComputeMatrix();
@@ -322,14 +322,14 @@ namespace Brivelin.AECPlus.Elements.Roof {
 		/// <summary>
 		/// 将外表面与屋缝轮廓线相交
 		/// </summary>
-		internal static Poly2ExList ClipOutline(A.JL type, Poly2 outPoly2, Poly2List soffitPoly2List, eVisibleSurfaceOptions options) {
+		internal static Poly2ExList ClipOutline(A.SurfacePlateKind type, Poly2 outPoly2, Poly2List soffitPoly2List, eVisibleSurfaceOptions options) {
 			Poly2ExList poly3ExList = new Poly2ExList();
 			if (outPoly2 == null || soffitPoly2List == null) {
 				return poly3ExList;
 			}
 			try {
 				switch (type) {
-					case A.JL.M:
+					case A.SurfacePlateKind.M:
 						if (outPoly2.PointCount > 0) {
 							Poly2List outSoffitPoly2List = null;
 							// For outer cladding the soffit outlines are cut out of the face
@@ -369,7 +369,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
 							}
 						}
 						break;
-					case A.JL.P:
+					case A.SurfacePlateKind.P:
 						if (outPoly2.PointCount > 0) {
 							if (soffitPoly2List.Count > 0) {
 								// For soffit plates each soffit outline is intersected with the
@@ -428,15 +428,15 @@ namespace Brivelin.AECPlus.Elements.Roof {
 						// Soffit plates are built only when the shape option is OnlySoffit; outer
 						// plates are always built.
 						if (((BaseRoofShape)par.FindParent(typeof(BaseRoofShape))).ShapeProps.SurfacesOptions == eVisibleSurfaceOptions.OnlySoffit) {
-							UpdateSurfacePlates(A.JL.P, liveProps, par, plate, objList);
+							UpdateSurfacePlates(A.SurfacePlateKind.P, liveProps, par, plate, objList);
 						}
-						UpdateSurfacePlates(A.JL.M, outProps, par, plate, objList);
+						UpdateSurfacePlates(A.SurfacePlateKind.M, outProps, par, plate, objList);
 					}
 				} else {
 					if (((BaseRoofShape)par.FindParent(typeof(BaseRoofShape))).ShapeProps.SurfacesOptions == eVisibleSurfaceOptions.OnlySoffit) {
-						UpdateSurfacePlates(A.JL.P, liveProps, par, par.RoofSurface, objList);
+						UpdateSurfacePlates(A.SurfacePlateKind.P, liveProps, par, par.RoofSurface, objList);
 					}
-					UpdateSurfacePlates(A.JL.M, outProps, par, par.RoofSurface, objList);
+					UpdateSurfacePlates(A.SurfacePlateKind.M, outProps, par, par.RoofSurface, objList);
 				}
 			} catch (Exception ex) {
 				Logging.Log(null, ex.StackTrace);
@@ -445,7 +445,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
 		/// <summary>
 		/// 板提取
 		/// </summary>
-		internal static void UpdateSurfacePlates(A.JL type, RoofSurfacePlateProperties surProps, BaseRoofSurface par, GarmeZoSurface plate, BaseObjectCollList objList) {
+		internal static void UpdateSurfacePlates(A.SurfacePlateKind type, RoofSurfacePlateProperties surProps, BaseRoofSurface par, GarmeZoSurface plate, BaseObjectCollList objList) {
 			try {
 				Poly2List outSurPoly2List = null;
 				AECRoofElement parRoofElement = null;
@@ -467,10 +467,10 @@ namespace Brivelin.AECPlus.Elements.Roof {
 				}
 				BaseObjectCollList bList = null;
 				switch (type) {
-					case A.JL.P:
+					case A.SurfacePlateKind.P:
 						bList = ComponentBaseUtils.FindChildrenOnlyNotGeometricManuel(par, typeof(BaseRoofLivingSurface), false);
 						break;
-					case A.JL.M:
+					case A.SurfacePlateKind.M:
 						bList = ComponentBaseUtils.FindChildrenOnlyNotGeometricManuel(par, typeof(BaseRoofOuterSurface), false);
 						break;
 				}
@@ -487,7 +487,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
 					// so the plates still left there have not been updated by this pass.
 					for (int i = 0; i < poly3List.Count; i++) {
 						if (i < baseObjList.Count) {
-							if (type == A.JL.P) {
+							if (type == A.SurfacePlateKind.P) {
 								BaseRoofLivingSurface liveSurface = baseObjList[i] as BaseRoofLivingSurface;
 								liveSurface.RoofSurface = poly3List[i] as GarmeZoSurface;
 								liveSurface.RoofSurface.Crease = plate.Crease;
@@ -495,7 +495,7 @@ namespace Brivelin.AECPlus.Elements.Roof {
 								liveSurface.RoofSurface.RemoveUnnecessaryPoints();
 								liveSurface.ConstructSolidGeometry();
 								objList.Remove(liveSurface);
-							} else if (type == A.JL.M) {
+							} else if (type == A.SurfacePlateKind.M) {
 								BaseRoofOuterSurface outerSurface = baseObjList[i] as BaseRoofOuterSurface;
 								outerSurface.RoofSurface = poly3List[i] as GarmeZoSurface;
 								outerSurface.RoofSurface.Crease = plate.Crease;
@@ -509,11 +509,11 @@ namespace Brivelin.AECPlus.Elements.Roof {
 							newPlate.Crease = plate.Crease;
 							newPlate.RemoveDuplicates();
 							newPlate.RemoveUnnecessaryPoints();
-							if (type == A.JL.P) {
+							if (type == A.SurfacePlateKind.P) {
 								BaseRoofLivingSurface surface = new BaseRoofLivingSurface(parRoofElement.Document, surProps as RoofLivingSurfaceProperties, newPlate);
 								int num = par.AddChildElement(surface, false);
 								surface.ConstructSolidGeometry();
-							} else if (type == A.JL.M) {
+							} else if (type == A.SurfacePlateKind.M) {
 								BaseRoofOuterSurface outer = new BaseRoofOuterSurface(parRoofElement.Document, surProps as RoofOuterSurfaceProperties, newPlate);
 								int num = par.AddChildElement(outer, false);
 								outer.ConstructSolidGeometry();

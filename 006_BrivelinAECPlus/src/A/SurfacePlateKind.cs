@@ -3,7 +3,7 @@ namespace A
     /// <summary>
     /// Kind of surface plate: P the living (soffit) side, M the outer cladding.
     /// </summary>
-    enum JL
+    enum SurfacePlateKind
     {
         P,
         M
