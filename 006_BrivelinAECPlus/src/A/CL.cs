@@ -46,7 +46,7 @@ namespace A
         public abstract UL M();
 
         /// <summary>
-        /// The chimney openings (the holes tagged KL) in the roof surfaces of both sections: the
+        /// The chimney openings (the holes tagged ChimneyOpeningTag) in the roof surfaces of both sections: the
         /// structure clips the tie pieces at them and sets trimmers around them.
         /// </summary>
         public Poly3List P()
@@ -65,7 +65,7 @@ namespace A
                         if (roofSurface == null || roofSurface.Holes == null) continue;
                         foreach (Poly3 hole in roofSurface.Holes)
                         {
-                            if (hole.Tag is KL) outlines.Add(hole);
+                            if (hole.Tag is ChimneyOpeningTag) outlines.Add(hole);
                         }
                     }
                 }

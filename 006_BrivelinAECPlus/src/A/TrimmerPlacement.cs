@@ -23,11 +23,11 @@ namespace A
             Location = location;
             TrimmerSurface = surface;
 
-            // A surface tagged with KL takes its target element from that wrapper; otherwise the
+            // A surface tagged with ChimneyOpeningTag takes its target element from that wrapper; otherwise the
             // tag itself is used, or null when it is not an element.
-            if (((C1Poly3W)surface).Tag is KL)
+            if (((C1Poly3W)surface).Tag is ChimneyOpeningTag)
             {
-                TargetElement = ((KL)((C1Poly3W)surface).Tag).L;
+                TargetElement = ((ChimneyOpeningTag)((C1Poly3W)surface).Tag).Chimney;
             }
             else
             {

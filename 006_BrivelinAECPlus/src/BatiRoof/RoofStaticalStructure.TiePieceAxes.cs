@@ -296,9 +296,9 @@ namespace Brivelin.AECPlus.BatiRoof
          try
          {
             Matrix34 inverse = Matrix34.Invert(transform);
-            A.KL tag = opening.Tag as A.KL;
+            A.ChimneyOpeningTag tag = opening.Tag as A.ChimneyOpeningTag;
             TimberReplacementProperties properties = null;
-            IBasePropertiesEnumerator enumerator = tag.L.Properties.GetEnumerator();
+            IBasePropertiesEnumerator enumerator = tag.Chimney.Properties.GetEnumerator();
             while (enumerator.MoveNext())
             {
                TimberReplacementProperties current = enumerator.Current as TimberReplacementProperties;
@@ -312,7 +312,7 @@ namespace Brivelin.AECPlus.BatiRoof
                   properties = current;
                }
             }
-            Crease crease = tag.gw.CreaseProperties.Data;
+            Crease crease = tag.Crease.CreaseProperties.Data;
             double trimmerJointWidth = crease.Rafter.Width;
             // Rafter sizes are the defaults and are overridden only by properties that are set.
             double trimmerJoistHeight = crease.Rafter.Height;
@@ -347,8 +347,8 @@ namespace Brivelin.AECPlus.BatiRoof
                   packedPieceHeight = crease.TiePieces[layerIndex].Height;
                }
             }
-            Brivelin.CyAEC.Elements.BaseChimney replacement = tag.L;
-            BaseObjectCollList list = tag.gw.FindChildren(typeof(BeamTrimmerJoint), true);
+            Brivelin.CyAEC.Elements.BaseChimney replacement = tag.Chimney;
+            BaseObjectCollList list = tag.Crease.FindChildren(typeof(BeamTrimmerJoint), true);
             BeamTrimmerJoint topJoint = null;
             BeamTrimmerJoint bottomJoint = null;
             BeamTrimmerJoint leftJoint = null;
@@ -411,10 +411,10 @@ namespace Brivelin.AECPlus.BatiRoof
                   length += gapAfter;
                }
             }
-            A.TrimmerPlacement topTag = new A.TrimmerPlacement(eTrimmerLocation.top, tag.gw, tag.L, topJoint, layerIndex);
-            A.TrimmerPlacement bottomTag = new A.TrimmerPlacement(eTrimmerLocation.bottom, tag.gw, tag.L, bottomJoint, layerIndex);
-            A.TrimmerPlacement leftTag = new A.TrimmerPlacement(eTrimmerLocation.left, tag.gw, tag.L, leftJoint, layerIndex);
-            A.TrimmerPlacement rightTag = new A.TrimmerPlacement(eTrimmerLocation.right, tag.gw, tag.L, rightJoint, layerIndex);
+            A.TrimmerPlacement topTag = new A.TrimmerPlacement(eTrimmerLocation.top, tag.Crease, tag.Chimney, topJoint, layerIndex);
+            A.TrimmerPlacement bottomTag = new A.TrimmerPlacement(eTrimmerLocation.bottom, tag.Crease, tag.Chimney, bottomJoint, layerIndex);
+            A.TrimmerPlacement leftTag = new A.TrimmerPlacement(eTrimmerLocation.left, tag.Crease, tag.Chimney, leftJoint, layerIndex);
+            A.TrimmerPlacement rightTag = new A.TrimmerPlacement(eTrimmerLocation.right, tag.Crease, tag.Chimney, rightJoint, layerIndex);
             // The trimmers sit half their width inside the top and bottom edges of the bbox.
             topAxis = new RayXYZ(false, new Vector3(startX, bbox.max.y - (0.5 * trimmerJointWidth), 0.0), new Vector3(length, 0.0, 0.0), topTag);
             bottomAxis = new RayXYZ(false, new Vector3(startX, bbox.min.y + (0.5 * trimmerJointWidth), 0.0), new Vector3(length, 0.0, 0.0), bottomTag);

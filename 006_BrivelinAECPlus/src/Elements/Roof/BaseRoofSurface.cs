@@ -845,7 +845,7 @@ V2DObjectBehaviorFlags.ObjIsCuttable | V2DObjectBehaviorFlags.ObjIsProjectable);
 			// leaves other holes in place.
 			foreach (GarmeZo.GarmeZoSurface p in this.RoofSurface.Holes)
 			{
-				if (p.Tag is A.KL)
+				if (p.Tag is A.ChimneyOpeningTag)
 				{
 					ret.Add(p);
 				}
@@ -917,7 +917,7 @@ V2DObjectBehaviorFlags.ObjIsCuttable | V2DObjectBehaviorFlags.ObjIsProjectable);
 					HOLE.Points.Add(Vector3.PiercingVertialWidthPlane(v, P_W, normal));
 				}
 				GarmeZo.GarmeZoSurface hole = new GarmeZo.GarmeZoSurface();
-				hole.Tag = new A.KL(chimny, this.ParentCreaseElement);
+				hole.Tag = new A.ChimneyOpeningTag(chimny, this.ParentCreaseElement);
 				RoofCrease.ReplacementHoleAddEdges(HOLE, hole);
 				return hole;
 			}

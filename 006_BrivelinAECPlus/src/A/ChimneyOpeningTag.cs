@@ -6,15 +6,15 @@ namespace A
     /// <summary>
     /// Tag of a roof opening made by a chimney: the chimney and the crease it stands in.
     /// </summary>
-    class KL
+    class ChimneyOpeningTag
     {
-        public BaseChimney L;
-        public BaseRoofCrease gw;
+        public BaseChimney Chimney;
+        public BaseRoofCrease Crease;
 
-        public KL(BaseChimney chimney, BaseRoofCrease crease)
+        public ChimneyOpeningTag(BaseChimney chimney, BaseRoofCrease crease)
         {
-            L = chimney;
-            gw = crease;
+            Chimney = chimney;
+            Crease = crease;
         }
     }
 }
