@@ -15,7 +15,7 @@ namespace A
     /// Groups the rays of two roof sections, together with any extra sections whose reference edge
     /// runs the same way, so rays lying in one plane end up in one group.
     /// </summary>
-    class ParallelSectionUnion : CL
+    class ParallelSectionUnion : SectionUnion
     {
         public BaseObjectCollList ParallelSections = new BaseObjectCollList();
         public ParallelSectionUnion(BaseRoofSection plane1, BaseRoofSection plane2) : base(plane1, plane2) { }
@@ -58,12 +58,12 @@ namespace A
         /// Builds one group per distinct origin of a first-side ray that runs across the reference
         /// edge, then attaches the second-side rays lying in that group's plane.
         /// </summary>
-        public override UL M()
+        public override TiePieceRegionCollection M()
         {
             // Used both to find an existing group by origin and to test whether a second-side ray
             // lies in the group's plane.
             double tolerance = 0.001;
-            UL groups = new UL();
+            TiePieceRegionCollection groups = new TiePieceRegionCollection();
             RayXYZArray firstRays = new RayXYZArray();
             RayXYZArray secondRays = new RayXYZArray();
             CollectRays(gx, ref firstRays);
@@ -79,10 +79,10 @@ namespace A
                 // on the absolute cosine.
                 if (Math.Abs(direction.DotProduct(Vector3.Normalize(ray.Dir))) <= 0.0017)
                 {
-                    QL group = groups.L(ray.Org, tolerance);
+                    TiePieceRegion group = groups.L(ray.Org, tolerance);
                     if (group == null)
                     {
-                        group = new QL(this, ray.Org, direction);
+                        group = new TiePieceRegion(this, ray.Org, direction);
 
                         Vector3 firstFoot = firstEdge.PerpendicularPoint(ray.Org);
                         Vector3 secondFoot = secondEdge.PerpendicularPoint(ray.Org);

@@ -9,7 +9,7 @@ namespace A
     {
         public SectionUnionCollection() { }
 
-        public int Add(CL union)
+        public int Add(SectionUnion union)
         {
             return List.Add(union);
         }
@@ -25,9 +25,9 @@ namespace A
         /// Returns the first union that holds either section on either side, not only a union
         /// holding both; null when none matches.
         /// </summary>
-        public CL Find(BaseRoofSection section1, BaseRoofSection section2)
+        public SectionUnion Find(BaseRoofSection section1, BaseRoofSection section2)
         {
-            foreach (CL union in List)
+            foreach (SectionUnion union in List)
             {
                 if (union.gx.Equals(section1) || union.gx.Equals(section2)) return union;
                 if (union.gy != null)
@@ -39,9 +39,9 @@ namespace A
         }
 
 
-        public CL this[int index]
+        public SectionUnion this[int index]
         {
-            get { return (CL)List[index]; }
+            get { return (SectionUnion)List[index]; }
             set { List[index] = value; }
         }
     }

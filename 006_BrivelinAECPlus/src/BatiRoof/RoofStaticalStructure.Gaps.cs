@@ -201,7 +201,7 @@ namespace Brivelin.AECPlus.BatiRoof
         /// <summary>
         /// The tie pieces of a region: those of the crease its first rafter lies in.
         /// </summary>
-        private IEnumerable GetTiePieces(A.QL region)
+        private IEnumerable GetTiePieces(A.TiePieceRegion region)
         {
             if (region.gr.Count > 0)
             {

@@ -515,7 +515,7 @@ namespace Brivelin.AECPlus.BatiRoof
                         // A pair is stored only once for both directions. When the pair already
                         // exists and this section is not its gy side, the section is recorded on
                         // it as the other side.
-                        CL pair = sectionPairs.Find(section, opposite);
+                        SectionUnion pair = sectionPairs.Find(section, opposite);
                         if (pair == null)
                         {
                             int index = sectionPairs.Add(section, opposite);
@@ -542,7 +542,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     BaseRoofSection single = (BaseRoofSection)sectionEnumerator.Current;
                     if (single.OpposideSection == null)
                     {
-                        int singleIndex = sectionPairs.Add((CL)new GL(single));
+                        int singleIndex = sectionPairs.Add((SectionUnion)new SingleSectionUnion(single));
                     }
                 }
                 return sectionPairs;

@@ -25,7 +25,7 @@ namespace Brivelin.AECPlus.BatiRoof
       /// Builds the axis of one tie piece in region and adds it to axes, as one ray or as two for
       /// double-sided pieces. Any exception is logged and nothing is added.
       /// </summary>
-      private void AddTiePieceAxis(A.QL region, TiePiece tiePiece, ref RayXYZArray axes)
+      private void AddTiePieceAxis(A.TiePieceRegion region, TiePiece tiePiece, ref RayXYZArray axes)
       {
          try
          {
@@ -575,7 +575,7 @@ namespace Brivelin.AECPlus.BatiRoof
       /// tiePieces[i] and is also used as the layer index. Each layer is clipped at its own height.
       /// Axes without an A.TiePiecePlacement tag are dropped from the result, and empty groups add nothing.
       /// </summary>
-      private void ClipTiePieceAxes(A.CL section, ref RayXYZArray tiePieceAxes, ref RayXYZArray trimmerAxes)
+      private void ClipTiePieceAxes(A.SectionUnion section, ref RayXYZArray tiePieceAxes, ref RayXYZArray trimmerAxes)
       {
          Poly3List outlines = section.P();
          if (outlines.Count >= 1)
@@ -626,7 +626,7 @@ namespace Brivelin.AECPlus.BatiRoof
       /// is tied to the outline edge it lands on. If clipping yields nothing, the original axes are
       /// kept.
       /// </summary>
-      private void ClipTiePieceLayer(bool createTrimmers, Poly3List outlines, A.CL section, double height, int layerIndex, RayXYZArray axes, ref RayXYZArray trimmerAxes)
+      private void ClipTiePieceLayer(bool createTrimmers, Poly3List outlines, A.SectionUnion section, double height, int layerIndex, RayXYZArray axes, ref RayXYZArray trimmerAxes)
       {
          Line3 referenceEdge = section.gx.SectionProperties.Data.ReferenceEdge;
          // The layer height is part of this frame, so the clipping happens in the layer's own

@@ -32,9 +32,9 @@ namespace Brivelin.AECPlus.BatiRoof
             trimmerAxList = new RayXYZArray();
             try
             {
-                foreach (A.CL roofBaseHull in this.ko())
+                foreach (A.SectionUnion roofBaseHull in this.ko())
                 {
-                    A.UL hullPoly = roofBaseHull.M();
+                    A.TiePieceRegionCollection hullPoly = roofBaseHull.M();
                     if (hullPoly == null)
                     {
                         continue;
@@ -61,7 +61,7 @@ namespace Brivelin.AECPlus.BatiRoof
                         }
                     }
                     RayXYZArray rayXYZArray = new RayXYZArray();
-                    foreach (A.QL region in hullPoly)
+                    foreach (A.TiePieceRegion region in hullPoly)
                     {
                         foreach (TiePiece tiePiece in this.GetTiePieces(region))
                         {

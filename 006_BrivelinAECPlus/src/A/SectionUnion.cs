@@ -11,12 +11,12 @@ namespace A
     /// <summary>
     /// Two roof sections whose rafters a tie piece joins: their rafter axes and their outlines.
     /// </summary>
-    abstract class CL
+    abstract class SectionUnion
     {
         public BaseRoofSection gx;
         public BaseRoofSection gy;
 
-        protected CL(BaseRoofSection section1, BaseRoofSection section2)
+        protected SectionUnion(BaseRoofSection section1, BaseRoofSection section2)
         {
             gx = section1;
             gy = section2;
@@ -43,7 +43,7 @@ namespace A
         }
 
         /// <summary>The rafter groups, one a plane across both sections.</summary>
-        public abstract UL M();
+        public abstract TiePieceRegionCollection M();
 
         /// <summary>
         /// The chimney openings (the holes tagged ChimneyOpeningTag) in the roof surfaces of both sections: the

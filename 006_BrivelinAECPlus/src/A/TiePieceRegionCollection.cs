@@ -4,25 +4,25 @@ namespace A
     /// <summary>
     /// The rafter groups of a section union, found by their origin.
     /// </summary>
-    class UL : System.Collections.CollectionBase
+    class TiePieceRegionCollection : System.Collections.CollectionBase
     {
-        public int L(QL group)
+        public int L(TiePieceRegion group)
         {
             return List.Add(group);
         }
 
-        public QL L(Vector3 origin, double tolerance)
+        public TiePieceRegion L(Vector3 origin, double tolerance)
         {
-            foreach (QL group in List)
+            foreach (TiePieceRegion group in List)
             {
                 if ((group.gs.Point - origin).Length <= tolerance) return group;
             }
             return null;
         }
 
-        public QL this[int index]
+        public TiePieceRegion this[int index]
         {
-            get { return (QL)List[index]; }
+            get { return (TiePieceRegion)List[index]; }
         }
     }
 }

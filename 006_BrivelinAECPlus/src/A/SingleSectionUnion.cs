@@ -5,13 +5,13 @@ namespace A
     /// A roof section without an opposite one: its outlines hold trimmers, but with no rafters
     /// across from its own it makes no tie piece region.
     /// </summary>
-    class GL : CL
+    class SingleSectionUnion : SectionUnion
     {
-        public GL(BaseRoofSection section) : base(section, null) { }
+        public SingleSectionUnion(BaseRoofSection section) : base(section, null) { }
 
-        public override UL M()
+        public override TiePieceRegionCollection M()
         {
-            return new UL();
+            return new TiePieceRegionCollection();
         }
     }
 }

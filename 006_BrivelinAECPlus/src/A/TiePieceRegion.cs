@@ -8,9 +8,9 @@ namespace A
     /// One tie piece region: the rafters of both sides lying in one plane across the reference
     /// edges, and the line joining the reference edges there.
     /// </summary>
-    class QL
+    class TiePieceRegion
     {
-        public CL Union;
+        public SectionUnion Union;
         /// <summary>The line from the first reference edge to the second.</summary>
         public RayXYZ gt;
         /// <summary>Rafter axes of the first side.</summary>
@@ -20,7 +20,7 @@ namespace A
         /// <summary>The plane of the group (through its origin, normal along the reference edge).</summary>
         public PlanePN gs;
 
-        public QL(CL union, Vector3 origin, Vector3 direction)
+        public TiePieceRegion(SectionUnion union, Vector3 origin, Vector3 direction)
         {
             Union = union;
             gs = new PlanePN(new Vector3(origin), new Vector3(direction));
