@@ -29,7 +29,7 @@ namespace A
         /// section whose edge points the same way.
         /// </summary>
         protected void CollectRays(BaseRoofSection section, ref RayXYZArray rays) {
-            base.P(section, ref rays);
+            base.AddRafterAxes(section, ref rays);
 
             if (this.ParallelSections != null)
             {
@@ -46,7 +46,7 @@ namespace A
                         // -1 and is skipped.
                         if (Math.Abs(1 - dot) <= 0.0017)
                         {
-                            base.P(parallel, ref rays);
+                            base.AddRafterAxes(parallel, ref rays);
                         }
                     }
                 }
@@ -58,7 +58,7 @@ namespace A
         /// Builds one group per distinct origin of a first-side ray that runs across the reference
         /// edge, then attaches the second-side rays lying in that group's plane.
         /// </summary>
-        public override TiePieceRegionCollection M()
+        public override TiePieceRegionCollection GetRegions()
         {
             // Used both to find an existing group by origin and to test whether a second-side ray
             // lies in the group's plane.
@@ -66,11 +66,11 @@ namespace A
             TiePieceRegionCollection groups = new TiePieceRegionCollection();
             RayXYZArray firstRays = new RayXYZArray();
             RayXYZArray secondRays = new RayXYZArray();
-            CollectRays(gx, ref firstRays);
-            CollectRays(gy, ref secondRays);
+            CollectRays(Section1, ref firstRays);
+            CollectRays(Section2, ref secondRays);
 
-            Line3 firstEdge = gx.SectionProperties.Data.ReferenceEdge;
-            Line3 secondEdge = gy.SectionProperties.Data.ReferenceEdge;
+            Line3 firstEdge = Section1.SectionProperties.Data.ReferenceEdge;
+            Line3 secondEdge = Section2.SectionProperties.Data.ReferenceEdge;
             Vector3 direction = Vector3.Normalize(firstEdge.p2 - firstEdge.p1);
 
             foreach (RayXYZ ray in firstRays.Rays)
@@ -79,7 +79,7 @@ namespace A
                 // on the absolute cosine.
                 if (Math.Abs(direction.DotProduct(Vector3.Normalize(ray.Dir))) <= 0.0017)
                 {
-                    TiePieceRegion group = groups.L(ray.Org, tolerance);
+                    TiePieceRegion group = groups.Find(ray.Org, tolerance);
                     if (group == null)
                     {
                         group = new TiePieceRegion(this, ray.Org, direction);
@@ -88,23 +88,23 @@ namespace A
                         Vector3 secondFoot = secondEdge.PerpendicularPoint(ray.Org);
                         // Joins the feet of the perpendiculars from the ray origin onto both
                         // reference edges.
-                        group.gt = new RayXYZ(true, firstFoot, secondFoot);
+                        group.ReferenceLine = new RayXYZ(true, firstFoot, secondFoot);
 
 
-                        group.gr.Add(ray);
+                        group.FirstRafters.Add(ray);
 
-                        int index = groups.L(group);
+                        int index = groups.Add(group);
                     }
                     else
                     {
-                        group.gr.Add(ray);
+                        group.FirstRafters.Add(ray);
                         // A ray joining an existing group skips the matching below, because that
                         // group has already taken its second-side rays.
                         continue;
                     }
 
-                    Vector3 planePoint = group.gs.Point;
-                    Vector3 normalEnd = planePoint + group.gs.Normal;
+                    Vector3 planePoint = group.Plane.Point;
+                    Vector3 normalEnd = planePoint + group.Plane.Normal;
 
                     foreach (RayXYZ other in secondRays.Rays)
                     {
@@ -112,12 +112,12 @@ namespace A
                         {
                             if (Math.Abs(Vector3.GetLambdaPlumb(planePoint, normalEnd, other.Org)) < tolerance)
                             {
-                                group.M.Add(other);
+                                group.SecondRafters.Add(other);
                             }
                         }
                     }
 
-                    foreach (RayXYZ matched in group.M.Rays)
+                    foreach (RayXYZ matched in group.SecondRafters.Rays)
                     {
                         // Matched rays are dropped from the second side so a later group cannot
                         // claim them again.

@@ -13,20 +13,20 @@ namespace A
     /// </summary>
     abstract class SectionUnion
     {
-        public BaseRoofSection gx;
-        public BaseRoofSection gy;
+        public BaseRoofSection Section1;
+        public BaseRoofSection Section2;
 
         protected SectionUnion(BaseRoofSection section1, BaseRoofSection section2)
         {
-            gx = section1;
-            gy = section2;
+            Section1 = section1;
+            Section2 = section2;
         }
 
         /// <summary>
         /// Adds the axis of each rafter of the section, from its start along its length, tagged
         /// with its placement.
         /// </summary>
-        protected void P(BaseRoofSection section, ref RayXYZArray rays)
+        protected void AddRafterAxes(BaseRoofSection section, ref RayXYZArray rays)
         {
             foreach (BeamRafter rafter in section.FindChildren(typeof(BeamRafter), true))
             {
@@ -43,16 +43,16 @@ namespace A
         }
 
         /// <summary>The rafter groups, one a plane across both sections.</summary>
-        public abstract TiePieceRegionCollection M();
+        public abstract TiePieceRegionCollection GetRegions();
 
         /// <summary>
         /// The chimney openings (the holes tagged ChimneyOpeningTag) in the roof surfaces of both sections: the
         /// structure clips the tie pieces at them and sets trimmers around them.
         /// </summary>
-        public Poly3List P()
+        public Poly3List GetChimneyOpenings()
         {
             Poly3List outlines = new Poly3List();
-            foreach (BaseRoofSection section in new BaseRoofSection[] { gx, gy })
+            foreach (BaseRoofSection section in new BaseRoofSection[] { Section1, Section2 })
             {
                 if (section == null) continue;
                 foreach (BaseRoofCrease crease in section.FindChildren(typeof(BaseRoofCrease), false))

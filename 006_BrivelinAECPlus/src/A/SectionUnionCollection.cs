@@ -29,10 +29,10 @@ namespace A
         {
             foreach (SectionUnion union in List)
             {
-                if (union.gx.Equals(section1) || union.gx.Equals(section2)) return union;
-                if (union.gy != null)
+                if (union.Section1.Equals(section1) || union.Section1.Equals(section2)) return union;
+                if (union.Section2 != null)
                 {
-                    if (union.gy.Equals(section1) || union.gy.Equals(section2)) return union;
+                    if (union.Section2.Equals(section1) || union.Section2.Equals(section2)) return union;
                 }
             }
             return null;

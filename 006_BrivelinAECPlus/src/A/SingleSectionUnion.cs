@@ -9,7 +9,7 @@ namespace A
     {
         public SingleSectionUnion(BaseRoofSection section) : base(section, null) { }
 
-        public override TiePieceRegionCollection M()
+        public override TiePieceRegionCollection GetRegions()
         {
             return new TiePieceRegionCollection();
         }

@@ -12,18 +12,18 @@ namespace A
     {
         public SectionUnion Union;
         /// <summary>The line from the first reference edge to the second.</summary>
-        public RayXYZ gt;
+        public RayXYZ ReferenceLine;
         /// <summary>Rafter axes of the first side.</summary>
-        public RayXYZArray gr = new RayXYZArray();
+        public RayXYZArray FirstRafters = new RayXYZArray();
         /// <summary>Rafter axes of the second side.</summary>
-        public RayXYZArray M = new RayXYZArray();
+        public RayXYZArray SecondRafters = new RayXYZArray();
         /// <summary>The plane of the group (through its origin, normal along the reference edge).</summary>
-        public PlanePN gs;
+        public PlanePN Plane;
 
         public TiePieceRegion(SectionUnion union, Vector3 origin, Vector3 direction)
         {
             Union = union;
-            gs = new PlanePN(new Vector3(origin), new Vector3(direction));
+            Plane = new PlanePN(new Vector3(origin), new Vector3(direction));
         }
 
         /// <summary>
@@ -31,10 +31,10 @@ namespace A
         /// crossing topZ nearest to the middle of the region), facing away from the region; null
         /// when no rafter reaches that height.
         /// </summary>
-        public PlanePN L(RayXYZArray rays, double topZ, double bottomZ, TiePiece tiePiece)
+        public PlanePN GetRafterEndPlane(RayXYZArray rays, double topZ, double bottomZ, TiePiece tiePiece)
         {
-            if (rays == null || gt == null) return null;
-            Vector3 middle = gt.Org + gt.Dir * 0.5;
+            if (rays == null || ReferenceLine == null) return null;
+            Vector3 middle = ReferenceLine.Org + ReferenceLine.Dir * 0.5;
             middle.z = topZ;
             PlanePN level = new PlanePN(new Vector3(0, 0, topZ), new Vector3(0, 0, 1));
             PlanePN result = null;
@@ -60,12 +60,12 @@ namespace A
         /// The end plane at the reference edge of the first (start) or second side, at topZ,
         /// facing away from the region.
         /// </summary>
-        public PlanePN L(bool start, double topZ, double bottomZ, double levelZ)
+        public PlanePN GetReferenceEdgePlane(bool start, double topZ, double bottomZ, double levelZ)
         {
-            if (gt == null || gt.Dir.Length < 1e-9) return null;
-            Vector3 point = new Vector3(start ? gt.Org : gt.End);
+            if (ReferenceLine == null || ReferenceLine.Dir.Length < 1e-9) return null;
+            Vector3 point = new Vector3(start ? ReferenceLine.Org : ReferenceLine.End);
             point.z = topZ;
-            Vector3 direction = new Vector3(gt.Dir);
+            Vector3 direction = new Vector3(ReferenceLine.Dir);
             direction.z = 0;
             if (direction.Length < 1e-9) return null;
             direction = Vector3.Normalize(direction);

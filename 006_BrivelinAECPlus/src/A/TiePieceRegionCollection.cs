@@ -6,16 +6,16 @@ namespace A
     /// </summary>
     class TiePieceRegionCollection : System.Collections.CollectionBase
     {
-        public int L(TiePieceRegion group)
+        public int Add(TiePieceRegion group)
         {
             return List.Add(group);
         }
 
-        public TiePieceRegion L(Vector3 origin, double tolerance)
+        public TiePieceRegion Find(Vector3 origin, double tolerance)
         {
             foreach (TiePieceRegion group in List)
             {
-                if ((group.gs.Point - origin).Length <= tolerance) return group;
+                if ((group.Plane.Point - origin).Length <= tolerance) return group;
             }
             return null;
         }

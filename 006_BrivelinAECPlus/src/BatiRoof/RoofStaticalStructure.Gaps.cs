@@ -203,9 +203,9 @@ namespace Brivelin.AECPlus.BatiRoof
         /// </summary>
         private IEnumerable GetTiePieces(A.TiePieceRegion region)
         {
-            if (region.gr.Count > 0)
+            if (region.FirstRafters.Count > 0)
             {
-                A.RafterPlacement rafter = region.gr.Item(0).Tag as A.RafterPlacement;
+                A.RafterPlacement rafter = region.FirstRafters.Item(0).Tag as A.RafterPlacement;
                 if (rafter != null && rafter.Crease != null)
                 {
                     return rafter.Crease.CreaseProperties.Data.GetTiePieces();

@@ -513,7 +513,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     if (opposite != null)
                     {
                         // A pair is stored only once for both directions. When the pair already
-                        // exists and this section is not its gy side, the section is recorded on
+                        // exists and this section is not its Section2 side, the section is recorded on
                         // it as the other side.
                         SectionUnion pair = sectionPairs.Find(section, opposite);
                         if (pair == null)
@@ -525,7 +525,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             ParallelSectionUnion sectionPair = pair as ParallelSectionUnion;
                             if (sectionPair != null)
                             {
-                                if (!section.Equals(sectionPair.gy))
+                                if (!section.Equals(sectionPair.Section2))
                                 {
                                     sectionPair.AddParallelSection(section);
                                 }

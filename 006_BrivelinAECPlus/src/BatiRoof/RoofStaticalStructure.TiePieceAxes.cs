@@ -34,15 +34,15 @@ namespace Brivelin.AECPlus.BatiRoof
             // and support 2.5 give 5.5.
             double bottomZ = tiePiece.SupportHeight + this.hz.GetLevelZ();
             double topZ = bottomZ + tiePiece.Height;
-            PlanePN startPlane = region.L(region.gr, topZ, bottomZ, tiePiece);
-            PlanePN endPlane = region.L(region.M, topZ, bottomZ, tiePiece);
+            PlanePN startPlane = region.GetRafterEndPlane(region.FirstRafters, topZ, bottomZ, tiePiece);
+            PlanePN endPlane = region.GetRafterEndPlane(region.SecondRafters, topZ, bottomZ, tiePiece);
             // Returns when neither end plane is found, since with no end at all there is nothing
             // to bound the axis.
             if ((startPlane == null) && (endPlane == null))
             {
                return;
             }
-            RayXYZ axis = new RayXYZ(region.gt);
+            RayXYZ axis = new RayXYZ(region.ReferenceLine);
             // The axis is built at the top face height so it meets the end planes at that level.
             axis.Org.z = topZ;
             // Recorded before the fallbacks below, so the overlap test only runs for axes that
@@ -50,11 +50,11 @@ namespace Brivelin.AECPlus.BatiRoof
             bool planeMissing = (startPlane == null) || (endPlane == null);
             if (startPlane == null)
             {
-               startPlane = region.L(true, topZ, bottomZ, this.hz.GetLevelZ());
+               startPlane = region.GetReferenceEdgePlane(true, topZ, bottomZ, this.hz.GetLevelZ());
             }
             if (endPlane == null)
             {
-               endPlane = region.L(false, topZ, bottomZ, this.hz.GetLevelZ());
+               endPlane = region.GetReferenceEdgePlane(false, topZ, bottomZ, this.hz.GetLevelZ());
             }
             // Last fallback: planes square to the axis at its origin and at origin + Dir, so the
             // axis keeps its default length of one Dir.
@@ -70,17 +70,17 @@ namespace Brivelin.AECPlus.BatiRoof
             // between-beams adjustment and the width averaging still have a neighbour.
             if (startPlane.Tag == null)
             {
-               if (region.gr != null)
+               if (region.FirstRafters != null)
                {
-                  if (region.gr.Count > 0)
+                  if (region.FirstRafters.Count > 0)
                   {
-                     startPlane.Tag = region.gr.Item(0).Tag;
+                     startPlane.Tag = region.FirstRafters.Item(0).Tag;
                   }
                }
             }
-            if ((endPlane.Tag == null) && ((region.M != null) && (region.M.Count > 0)))
+            if ((endPlane.Tag == null) && ((region.SecondRafters != null) && (region.SecondRafters.Count > 0)))
             {
-               endPlane.Tag = region.M.Item(0).Tag;
+               endPlane.Tag = region.SecondRafters.Item(0).Tag;
             }
             eTiePieceLocation location = tiePiece.Location;
             // For pieces that sit between beams, each end plane is shifted against its beam, and
@@ -160,8 +160,8 @@ namespace Brivelin.AECPlus.BatiRoof
                      case eTiePieceAlignment.eDoubleSided:
                         {
                            RayXYZ secondAxis = new RayXYZ(axis);
-                           secondAxis.Org += region.gs.Normal * width;
-                           axis.Org -= region.gs.Normal * width;
+                           secondAxis.Org += region.Plane.Normal * width;
+                           axis.Org -= region.Plane.Normal * width;
                            A.TiePiecePlacement firstTag = new A.TiePiecePlacement(tiePiece, startPlane, endPlane);
                            A.TiePiecePlacement secondTag = new A.TiePiecePlacement(tiePiece, startPlane, endPlane);
                            axis.Tag = firstTag;
@@ -174,7 +174,7 @@ namespace Brivelin.AECPlus.BatiRoof
                         }
                      case eTiePieceAlignment.eLeft:
                         {
-                           axis.Org += region.gs.Normal * width;
+                           axis.Org += region.Plane.Normal * width;
                            axis.Tag = new A.TiePiecePlacement(tiePiece, startPlane, endPlane);
                            axes.Add(axis);
                            break;
@@ -182,7 +182,7 @@ namespace Brivelin.AECPlus.BatiRoof
                      // Any other alignment, taken here as right, offsets against the normal.
                      default:
                         {
-                           axis.Org -= region.gs.Normal * width;
+                           axis.Org -= region.Plane.Normal * width;
                            axis.Tag = new A.TiePiecePlacement(tiePiece, startPlane, endPlane);
                            axes.Add(axis);
                            break;
@@ -577,7 +577,7 @@ namespace Brivelin.AECPlus.BatiRoof
       /// </summary>
       private void ClipTiePieceAxes(A.SectionUnion section, ref RayXYZArray tiePieceAxes, ref RayXYZArray trimmerAxes)
       {
-         Poly3List outlines = section.P();
+         Poly3List outlines = section.GetChimneyOpenings();
          if (outlines.Count >= 1)
          {
             List<RayXYZArray> groups = new List<RayXYZArray>();
@@ -628,7 +628,7 @@ namespace Brivelin.AECPlus.BatiRoof
       /// </summary>
       private void ClipTiePieceLayer(bool createTrimmers, Poly3List outlines, A.SectionUnion section, double height, int layerIndex, RayXYZArray axes, ref RayXYZArray trimmerAxes)
       {
-         Line3 referenceEdge = section.gx.SectionProperties.Data.ReferenceEdge;
+         Line3 referenceEdge = section.Section1.SectionProperties.Data.ReferenceEdge;
          // The layer height is part of this frame, so the clipping happens in the layer's own
          // plane.
          Matrix34 toSection = Matrix34.Translation(0.0, 0.0, height) * Matrix34.FromTwoPoints(referenceEdge.p1, referenceEdge.p2) * Matrix34.RotationZ(0.0, -1.0);

@@ -34,7 +34,7 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                 foreach (A.SectionUnion roofBaseHull in this.ko())
                 {
-                    A.TiePieceRegionCollection hullPoly = roofBaseHull.M();
+                    A.TiePieceRegionCollection hullPoly = roofBaseHull.GetRegions();
                     if (hullPoly == null)
                     {
                         continue;
@@ -55,7 +55,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 break;
                             }
                         }
-                        if (!mirrorRoofHull.gx.Equals(baseSection) && !mirrorRoofHull.gy.Equals(baseSection) && !flag)
+                        if (!mirrorRoofHull.Section1.Equals(baseSection) && !mirrorRoofHull.Section2.Equals(baseSection) && !flag)
                         {
                             continue;
                         }
