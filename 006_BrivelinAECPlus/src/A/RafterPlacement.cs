@@ -14,7 +14,7 @@ namespace A
         public NcNode Node = null;
         public Matrix34 Transform = null;
         public Matrix34 SecondTransform = null;
-        public AL Union = null;
+        public EdgePair Union = null;
         public GarmeZo.GarmeZoSurface Surface = null;
         public BaseRoofCrease Crease = null;
         public bool FirstFlag = false;

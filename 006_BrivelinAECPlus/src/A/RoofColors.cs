@@ -122,17 +122,17 @@ namespace A
         }
     }
 
-    internal class AL
+    internal class EdgePair
     {
         public GarmeZoEdge gn;
         public GarmeZoEdge M;
 
-        public AL(GarmeZoEdge A1, GarmeZoEdge A2)
+        public EdgePair(GarmeZoEdge A1, GarmeZoEdge A2)
         {
             gn = A1;
             M = A2;
         }
-        public static AL L(RayXYZ aor)
+        public static EdgePair L(RayXYZ aor)
         {
             try
             {
@@ -145,7 +145,7 @@ namespace A
                 return null;
             }
         }
-        public static AL L(NcNode pNcNode) 
+        public static EdgePair L(NcNode pNcNode) 
         {
             try
             {
@@ -161,10 +161,10 @@ namespace A
 
 
         /// <summary>
-        /// Returns true only when the node's ray carries an RafterPlacement with an AL; otherwise aor and aml
+        /// Returns true only when the node's ray carries an RafterPlacement with an EdgePair; otherwise aor and aml
         /// may be left null.
         /// </summary>
-        public static bool L(NcNode pNcNode, out RayXYZ aor, out AL aml)
+        public static bool L(NcNode pNcNode, out RayXYZ aor, out EdgePair aml)
         {
             aor = null;
             aml = null;

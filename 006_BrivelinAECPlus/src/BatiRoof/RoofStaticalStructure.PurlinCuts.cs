@@ -240,7 +240,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     bool flag = false;
                     PurlinPlacement nl = rayXYZ.Tag as PurlinPlacement;
-                    AL al = nl.Tag as AL;
+                    EdgePair al = nl.Tag as EdgePair;
                     if (al != null)
                     {
                         if (nl.NodeElement != null)
@@ -616,7 +616,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 current.Dir.CopyValuesFrom(vector3List3 - vector3List2);
                                 // Either end edge may be null if the end point carried no edge
                                 // tag.
-                                xL.Union = new AL(garmeZoEdge, garmeZoEdge2);
+                                xL.Union = new EdgePair(garmeZoEdge, garmeZoEdge2);
                                 xL.Node = ncNode;
                                 ncNode.Tag = current;
                             }
@@ -632,7 +632,7 @@ namespace Brivelin.AECPlus.BatiRoof
         private void PlaceEdgeSaws(GarmeZoEdge edge, NcBaseObjCollection nodes, PlanePN plane, PlanePN secondPlane, double depth, double offsetZ)
         {
             RayXYZ rayXYZ = null;
-            AL al = null;
+            EdgePair al = null;
             // The planes are cloned before being shifted by offsetZ, so the caller's planes are
             // not changed.
             PlanePN pointNormal = plane.Clone() as PlanePN;
@@ -645,7 +645,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             foreach (NcNode ncNode in nodes)
             {
-                if (AL.L(ncNode, out rayXYZ, out al))
+                if (EdgePair.L(ncNode, out rayXYZ, out al))
                 {
                     Vector3 pointArr = null;
                     if (edge.Equals(al.gn))

@@ -171,7 +171,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     case 1:
                         {
                             RayXYZ ray = null;
-                            AL T_al = null;
+                            EdgePair T_al = null;
                             Vector3 T_planeVector = null;
                             Vector3 T1_SideVector = null;
                             Vector3 T2_edgeRay = null;
@@ -189,7 +189,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 while (T_nodeEnum.MoveNext())
                                 {
                                     NcNode T_node = (NcNode)T_nodeEnum.Current;
-                                    if (AL.L(T_node, out ray, out T_al))
+                                    if (EdgePair.L(T_node, out ray, out T_al))
                                     {
                                         Vector3 vector = null;
                                         Vector3 locPosi = null;
@@ -575,7 +575,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             while (enumerator2.MoveNext())
                             {
                                 RayXYZ rayXYZ = (RayXYZ)enumerator2.Current;
-                                AL T_al = AL.L(rayXYZ);
+                                EdgePair T_al = EdgePair.L(rayXYZ);
                                 if (T_al != null)
                                 {
                                     // A rafter is collected for every edge that touches either of

@@ -86,7 +86,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                             if (startEdge != null || endEdge != null)
                             {
-                                (ray.Tag as RafterPlacement).Union = new AL(startEdge, endEdge);
+                                (ray.Tag as RafterPlacement).Union = new EdgePair(startEdge, endEdge);
                             }
                         }
                     }

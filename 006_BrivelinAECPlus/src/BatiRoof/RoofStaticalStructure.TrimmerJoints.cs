@@ -202,7 +202,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 foreach (RayXYZ wTrimmerRay in wTrimmerRayArray.Rays)
                 {
                     Vector3List wListRayDir = new Vector3List();                //Liste der Schnittpunkte eines neuen CrossReferenceEdges
-                    A.AL wJointList2Rays = null;
+                    A.EdgePair wJointList2Rays = null;
 
                     foreach (RayXYZ wBalken in balkenLinien.Rays)               //alle Balkenlinien, Schnittpunkte ermitteln
                     {
@@ -227,13 +227,13 @@ namespace Brivelin.AECPlus.BatiRoof
                         if (new Poly2(((wListRayDir[0].Tag as RayXYZ).Tag as GarmeZoEdge).Info.ParentSurface as Poly3).IsPointInside(new Vector2(wTrimmerRay.Org), true, false))
                         {
                             GarmeZoEdge wtmpRayRI = (wListRayDir[0].Tag as RayXYZ).Tag as GarmeZoEdge;
-                            wJointList2Rays = new A.AL(null, wtmpRayRI.Info.CrossReference);
+                            wJointList2Rays = new A.EdgePair(null, wtmpRayRI.Info.CrossReference);
 
                             wNewTrimmerRay = new RayXYZ(wTrimmerRay.Org, wListRayDir[0]);
                         }
                         else
                         {
-                            wJointList2Rays = new A.AL(((wListRayDir[0].Tag as RayXYZ).Tag as GarmeZoEdge).Info.CrossReference, null);
+                            wJointList2Rays = new A.EdgePair(((wListRayDir[0].Tag as RayXYZ).Tag as GarmeZoEdge).Info.CrossReference, null);
 
                             wNewTrimmerRay = new RayXYZ(wListRayDir[0], wTrimmerRay.End);
                         }
@@ -267,7 +267,7 @@ namespace Brivelin.AECPlus.BatiRoof
                             GarmeZoEdge wTmpRoofEdge0 = (wTmpRay0.Tag as GarmeZoEdge);
                             GarmeZoEdge wTmpRoofEdge1 = (wTmpRay1.Tag as GarmeZoEdge);
 
-                            wJointList2Rays = new A.AL(wTmpRoofEdge0.Info.CrossReference, wTmpRoofEdge1.Info.CrossReference);
+                            wJointList2Rays = new A.EdgePair(wTmpRoofEdge0.Info.CrossReference, wTmpRoofEdge1.Info.CrossReference);
 
                             wTrimmerRay.Org.CopyValuesFrom(wNewTrimmerRay.Org);
                             wTrimmerRay.Dir.CopyValuesFrom(wNewTrimmerRay.Dir);

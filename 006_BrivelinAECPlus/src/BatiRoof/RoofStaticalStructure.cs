@@ -636,7 +636,7 @@ namespace Brivelin.AECPlus.BatiRoof
 								double single3 = length - lambdaPlumb;
 								Vector3 vector31 = null;
 								GarmeZoEdge arg3i = null;
-								A.AL hd = tag.Tag as A.AL;
+								A.EdgePair hd = tag.Tag as A.EdgePair;
 								if (hd != null)
 								{
 									// The piece to drop is the part on the smaller side of the
@@ -898,7 +898,7 @@ namespace Brivelin.AECPlus.BatiRoof
 							Vector3 vector32 = matrix343.MultPoint(new Vector3(vector2List[num1 + 1].x, vector2List[num1 + 1].y, rayXYZ3.Org.z));
 							current.Org = vector31;
 							current.Dir = vector32 - vector31;
-							tag.Tag = new A.AL(tag1, vector21);
+							tag.Tag = new A.EdgePair(tag1, vector21);
 							this.ExtendAtEdge(true, tag1, current);
 							this.ExtendAtEdge(false, vector21, current);
 							rayXYZArray1.Add(current);
@@ -912,7 +912,7 @@ namespace Brivelin.AECPlus.BatiRoof
 							vector21 = vector2List[num3 + 1].Tag as GarmeZoEdge;
 							A.PurlinPlacement nL = new A.PurlinPlacement(tag)
 							{
-								Tag = new A.AL(tag1, vector21)
+								Tag = new A.EdgePair(tag1, vector21)
 							};
 							RayXYZ rayXYZ4 = new RayXYZ(true, vector33, vector34, nL);
 							this.ExtendAtEdge(true, tag1, rayXYZ4);
