@@ -185,7 +185,7 @@ namespace A
       
     }
 
-    internal class HL
+    internal class PlanePair
     {
         public PlanePN L;
         public PlanePN M;
@@ -193,7 +193,7 @@ namespace A
         public object gp;
 
 
-        public HL(PlanePN P0, PlanePN P1)
+        public PlanePair(PlanePN P0, PlanePN P1)
         {
             L = P0;
             M = P1;

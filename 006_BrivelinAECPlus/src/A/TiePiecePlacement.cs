@@ -14,7 +14,7 @@ namespace A
     {
         public TiePiece TiePiece = null;
         public int Index = -1;
-        public HL Planes = null;
+        public PlanePair Planes = null;
         public TiePiecePlacement Parent = null;
         public BeamTiePiece Beam = null;
         public bool FirstFlag = false;
@@ -25,14 +25,14 @@ namespace A
         public TiePiecePlacement(TiePiece tiePiece, PlanePN firstPlane, PlanePN secondPlane)
         {
             TiePiece = tiePiece;
-            Planes = new HL(firstPlane, secondPlane);
+            Planes = new PlanePair(firstPlane, secondPlane);
         }
 
         public TiePiecePlacement(TiePiece tiePiece, PlanePN firstPlane, PlanePN secondPlane, TiePiecePlacement parent)
         {
             TiePiece = tiePiece;
             Parent = parent;
-            Planes = new HL(firstPlane, secondPlane);
+            Planes = new PlanePair(firstPlane, secondPlane);
         }
 
         /// <summary>
