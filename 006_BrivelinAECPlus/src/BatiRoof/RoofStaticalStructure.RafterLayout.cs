@@ -542,7 +542,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     BaseRoofSection single = (BaseRoofSection)sectionEnumerator.Current;
                     if (single.OpposideSection == null)
                     {
-                        int singleIndex = sectionPairs.Add((SectionUnion)new SingleSectionUnion(single));
+                        int singleIndex = sectionPairs.Add(new SingleSectionUnion(single));
                     }
                 }
                 return sectionPairs;
