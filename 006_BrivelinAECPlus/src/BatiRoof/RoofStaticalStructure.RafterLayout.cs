@@ -23,7 +23,7 @@ namespace Brivelin.AECPlus.BatiRoof
 {
     public partial class RoofStaticalStructure
     {
-        internal RayXYZArray L(BaseRoofCrease crease, RayXYZArray rays, RayXYZArray excludedRays, Poly3List surfaces, bool assignEdges)
+        internal RayXYZArray ClipRafterRays(BaseRoofCrease crease, RayXYZArray rays, RayXYZArray excludedRays, Poly3List surfaces, bool assignEdges)
         {
             try
             {
@@ -123,7 +123,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
         }
 
-        internal void T(RayXYZArray rays)
+        internal void SortByOriginX(RayXYZArray rays)
         {
             int count = rays.Count;
             int gap = 0;
@@ -148,7 +148,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
         }
 
-        internal void H(RayXYZArray rays)
+        internal void LiftToLevel(RayXYZArray rays)
         {
             if (rays != null)
             {
@@ -195,14 +195,14 @@ namespace Brivelin.AECPlus.BatiRoof
 
                 // The rays must be sorted by x before the layout and clipping steps run, because
                 // they rely on left-to-right order.
-                this.T(uniqueRays);
+                this.SortByOriginX(uniqueRays);
 
                 bool prepared = this.TrimmerJointInsert(crease, uniqueRays, extraElements, extraRays);
 
                 // The edge assignment is always turned on here, and the result is lifted to the
                 // roof level before it is returned.
-                elementRays = this.L(crease, uniqueRays, excludedRays, crease.tempLocalSurfaceList, true);
-                this.H(elementRays);
+                elementRays = this.ClipRafterRays(crease, uniqueRays, excludedRays, crease.tempLocalSurfaceList, true);
+                this.LiftToLevel(elementRays);
                 return elementRays;
             }
             catch (Exception ex)
@@ -212,12 +212,12 @@ namespace Brivelin.AECPlus.BatiRoof
             }
         }
 
-        internal RayXYZArray P(BaseRoofCrease crease, BaseObjectCollList elements)
+        internal RayXYZArray ComputeRoofRafter(BaseRoofCrease crease, BaseObjectCollList elements)
         {
             return this.ComputeRoofRafter(crease, elements, (BaseObjectCollList)null, (BaseObjectCollList)null, (RayXYZArray)null);
         }
 
-        private BaseBeamArea L(RayXYZArray rays, BaseRoofCrease crease, GarmeZoSurface surface)
+        private BaseBeamArea CreateBeamArea(RayXYZArray rays, BaseRoofCrease crease, GarmeZoSurface surface)
         {
             try
             {
@@ -288,7 +288,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
         }
 
-        internal bool kr(BaseRoofCrease crease, RayXYZArray rays)
+        internal bool CreateBeamAreas(BaseRoofCrease crease, RayXYZArray rays)
         {
             try
             {
@@ -366,7 +366,7 @@ namespace Brivelin.AECPlus.BatiRoof
                         {
                             // Each local surface that keeps at least one clipped ray gets its own
                             // beam area and rafters. A surface with none is skipped.
-                            this.L(clippedRays, crease, surface);
+                            this.CreateBeamArea(clippedRays, crease, surface);
                         }
                     }
                 }
@@ -467,7 +467,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 roofStaticalStructure = new RoofStaticalStructure(((AECElement)des).FindParent(typeof(AECRoofElement)) as AECRoofElement);
                 // Only the single target surface is used for clipping, and there is no exclusion
                 // list. cutRafters decides whether edges are assigned.
-                cutRays = roofStaticalStructure.L(targetCrease, projectedRays, (RayXYZArray)null, surfaceList, cutRafters);
+                cutRays = roofStaticalStructure.ClipRafterRays(targetCrease, projectedRays, (RayXYZArray)null, surfaceList, cutRafters);
                 if (cutRays != null)
                 {
                     // The cut geometry is built at local height. The level offset is added both as
@@ -498,7 +498,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
         }
 
-        internal SectionUnionCollection ko()
+        internal SectionUnionCollection GetSectionUnions()
         {
             try
             {
@@ -554,7 +554,7 @@ namespace Brivelin.AECPlus.BatiRoof
             }
         }
 
-        private void L(bool flag, RafterPlacement tag, TiePiece tiePiece, RayXYZ ray, ref PlanePN plane)
+        private void SetPurlinPlane(bool flag, RafterPlacement tag, TiePiece tiePiece, RayXYZ ray, ref PlanePN plane)
         {
             try
             {

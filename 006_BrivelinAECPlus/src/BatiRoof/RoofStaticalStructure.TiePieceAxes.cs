@@ -89,8 +89,8 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                A.RafterPlacement startBeam = startPlane.Tag as A.RafterPlacement;
                A.RafterPlacement endBeam = endPlane.Tag as A.RafterPlacement;
-               this.L(true, startBeam, tiePiece, axis, ref startPlane);
-               this.L(true, endBeam, tiePiece, axis, ref endPlane);
+               this.SetPurlinPlane(true, startBeam, tiePiece, axis, ref startPlane);
+               this.SetPurlinPlane(true, endBeam, tiePiece, axis, ref endPlane);
             }
             Vector3 start = axis.InterSection(startPlane);
             Vector3 end = axis.InterSection(endPlane);
@@ -740,7 +740,7 @@ namespace Brivelin.AECPlus.BatiRoof
                RayXYZ current = (RayXYZ) enumerator.Current;
                localAxes.Add(RayXYZ.TransCoordinates(current, fromSection));
             }
-            this.T(localAxes);
+            this.SortByOriginX(localAxes);
             localOutlines = new Poly3List();
             enumerator2 = outlines.GetEnumerator();
             while (enumerator2.MoveNext())

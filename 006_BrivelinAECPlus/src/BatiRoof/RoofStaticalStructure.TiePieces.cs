@@ -32,7 +32,7 @@ namespace Brivelin.AECPlus.BatiRoof
             trimmerAxList = new RayXYZArray();
             try
             {
-                foreach (A.SectionUnion roofBaseHull in this.ko())
+                foreach (A.SectionUnion roofBaseHull in this.GetSectionUnions())
                 {
                     A.TiePieceRegionCollection hullPoly = roofBaseHull.GetRegions();
                     if (hullPoly == null)

@@ -478,7 +478,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                     roofCrease.ComputeRoofSurfaceParameters();
                     roofCrease.CalcCurrentMatrix();
                     // Only this rafter is passed in, and only the first resulting ray is used.
-                    RayXYZArray raysCenter = structure.P(roofCrease, sparren);
+                    RayXYZArray raysCenter = structure.ComputeRoofRafter(roofCrease, sparren);
                     if (raysCenter.Rays.Count > 0)
                     {
                         A.RafterPlacement rayTag = raysCenter.Item(0).Tag as A.RafterPlacement;
