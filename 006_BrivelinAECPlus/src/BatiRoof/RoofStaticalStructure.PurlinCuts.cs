@@ -279,7 +279,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 RayXYZArray rayXYZArray = new RayXYZArray();
                 foreach (BaseRoofSection baseRoofSection in this.hz.FindChildren(typeof(BaseRoofSection), true))
                 {
-                    // The results of L are not checked. A section that fails still lets the others
+                    // The results of CollectPurlinAxes are not checked. A section that fails still lets the others
                     // be collected.
                     bool flag = this.CollectPurlinAxes(baseRoofSection, ref rayXYZArray);
                 }
