@@ -124,15 +124,15 @@ namespace A
 
     internal class EdgePair
     {
-        public GarmeZoEdge gn;
-        public GarmeZoEdge M;
+        public GarmeZoEdge StartEdge;
+        public GarmeZoEdge EndEdge;
 
         public EdgePair(GarmeZoEdge A1, GarmeZoEdge A2)
         {
-            gn = A1;
-            M = A2;
+            StartEdge = A1;
+            EndEdge = A2;
         }
-        public static EdgePair L(RayXYZ aor)
+        public static EdgePair Find(RayXYZ aor)
         {
             try
             {
@@ -145,7 +145,7 @@ namespace A
                 return null;
             }
         }
-        public static EdgePair L(NcNode pNcNode) 
+        public static EdgePair Find(NcNode pNcNode) 
         {
             try
             {
@@ -164,7 +164,7 @@ namespace A
         /// Returns true only when the node's ray carries an RafterPlacement with an EdgePair; otherwise aor and aml
         /// may be left null.
         /// </summary>
-        public static bool L(NcNode pNcNode, out RayXYZ aor, out EdgePair aml)
+        public static bool Find(NcNode pNcNode, out RayXYZ aor, out EdgePair aml)
         {
             aor = null;
             aml = null;

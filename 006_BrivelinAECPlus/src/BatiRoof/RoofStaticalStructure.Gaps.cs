@@ -227,7 +227,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 RayXYZ ray = trimmer.Tag as RayXYZ;
                 A.RafterPlacement data = ray.Tag as A.RafterPlacement;
                 Vector3 outside;
-                if (edge.Equals(data.Union.gn))
+                if (edge.Equals(data.Union.StartEdge))
                 {
                     outside = ray.Org - Vector3.Normalize(ray.Dir) * 10.0;
                 }

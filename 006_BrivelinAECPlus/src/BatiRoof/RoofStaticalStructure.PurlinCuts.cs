@@ -245,18 +245,18 @@ namespace Brivelin.AECPlus.BatiRoof
                     {
                         if (nl.NodeElement != null)
                         {
-                            if (al.gn != null)
+                            if (al.StartEdge != null)
                             {
-                                if (al.gn.Info.TypeID == 4)
+                                if (al.StartEdge.Info.TypeID == 4)
                                 {
-                                    this.PlaceEdgeSaw(rayXYZ, 0, al.gn, ref flag);
+                                    this.PlaceEdgeSaw(rayXYZ, 0, al.StartEdge, ref flag);
                                 }
                             }
-                            if (al.M != null)
+                            if (al.EndEdge != null)
                             {
-                                if (al.M.Info.TypeID == 4)
+                                if (al.EndEdge.Info.TypeID == 4)
                                 {
-                                    this.PlaceEdgeSaw(rayXYZ, 1, al.M, ref flag);
+                                    this.PlaceEdgeSaw(rayXYZ, 1, al.EndEdge, ref flag);
                                 }
                             }
                             if (flag)
@@ -645,19 +645,19 @@ namespace Brivelin.AECPlus.BatiRoof
             }
             foreach (NcNode ncNode in nodes)
             {
-                if (EdgePair.L(ncNode, out rayXYZ, out al))
+                if (EdgePair.Find(ncNode, out rayXYZ, out al))
                 {
                     Vector3 pointArr = null;
-                    if (edge.Equals(al.gn))
+                    if (edge.Equals(al.StartEdge))
                     {
                         // The reference point lies 10 units outside the end that touches this
-                        // edge. al.gn is the Org end and al.M is the End end, and nodes touching
+                        // edge. al.StartEdge is the Org end and al.EndEdge is the End end, and nodes touching
                         // neither are skipped.
                         pointArr = new Vector3(rayXYZ.Org - Vector3.Normalize(rayXYZ.Dir) * 10.0);
                     }
                     else
                     {
-                        if (!edge.Equals(al.M))
+                        if (!edge.Equals(al.EndEdge))
                         {
                             continue;
                         }

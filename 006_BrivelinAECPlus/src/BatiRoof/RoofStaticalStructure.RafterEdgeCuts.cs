@@ -189,7 +189,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 while (T_nodeEnum.MoveNext())
                                 {
                                     NcNode T_node = (NcNode)T_nodeEnum.Current;
-                                    if (EdgePair.L(T_node, out ray, out T_al))
+                                    if (EdgePair.Find(T_node, out ray, out T_al))
                                     {
                                         Vector3 vector = null;
                                         Vector3 locPosi = null;
@@ -197,14 +197,14 @@ namespace Brivelin.AECPlus.BatiRoof
                                         // start end the saw reference lies 10 units before the
                                         // origin. At the far end it lies 10 units past Org+Dir. A
                                         // node touching neither end is skipped.
-                                        if ((Vector3)edge == (Vector3)T_al.gn)
+                                        if ((Vector3)edge == (Vector3)T_al.StartEdge)
                                         {
                                             vector = new Vector3(ray.Org - Vector3.Normalize(ray.Dir) * 10.0);
                                             locPosi = new Vector3(ray.Org);
                                         }
                                         else
                                         {
-                                            if (!((Vector3)edge == (Vector3)T_al.M))
+                                            if (!((Vector3)edge == (Vector3)T_al.EndEdge))
                                             {
                                                 continue;
                                             }
@@ -575,12 +575,12 @@ namespace Brivelin.AECPlus.BatiRoof
                             while (enumerator2.MoveNext())
                             {
                                 RayXYZ rayXYZ = (RayXYZ)enumerator2.Current;
-                                EdgePair T_al = EdgePair.L(rayXYZ);
+                                EdgePair T_al = EdgePair.Find(rayXYZ);
                                 if (T_al != null)
                                 {
                                     // A rafter is collected for every edge that touches either of
                                     // its ends, so one rafter can be cut at both ends.
-                                    if ((Vector3)garmeZoEdge == (Vector3)T_al.gn || (Vector3)garmeZoEdge == (Vector3)T_al.M)
+                                    if ((Vector3)garmeZoEdge == (Vector3)T_al.StartEdge || (Vector3)garmeZoEdge == (Vector3)T_al.EndEdge)
                                     {
                                         RafterPlacement T_xl = rayXYZ.Tag as RafterPlacement;
                                        

@@ -455,7 +455,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                                 if (tmpJointData != null && tmpJointData.Union != null)
                                 {
-                                    if ((wCrossRef).Equals(tmpJointData.Union.gn) || (wCrossRef).Equals(tmpJointData.Union.M))
+                                    if ((wCrossRef).Equals(tmpJointData.Union.StartEdge) || (wCrossRef).Equals(tmpJointData.Union.EndEdge))
                                     {
                                         // A joint may touch the same rafter at both ends, so
                                         // duplicates are filtered out before SetWasserab.

@@ -645,12 +645,12 @@ namespace Brivelin.AECPlus.BatiRoof
 									if (single3 <= single2)
 									{
 										vector31 = vector3 - current.Org;
-										arg3i = hd.M;
+										arg3i = hd.EndEdge;
 									}
 									else
 									{
 										vector31 = current.End - vector3;
-										arg3i = hd.gn;
+										arg3i = hd.StartEdge;
 									}
 									double num = vector31.Length;
 									if (num >= 0.001)
