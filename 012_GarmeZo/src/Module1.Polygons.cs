@@ -89,12 +89,12 @@ internal partial class Module1
 	}
 
 	/// <summary>
-	/// Releases the polygon's point list. The memory itself is freed only when bit 0 of A_0 is set.
+	/// Releases the polygon's point list. The memory itself is freed only when bit 0 of flags is set.
 	/// </summary>
-	internal unsafe static void* agr(RoofCalc.RoofMath.CPolygon* P, uint A_0)
+	internal unsafe static void* agr(RoofCalc.RoofMath.CPolygon* P, uint flags)
 	{
 		xn((std.cr*)((nint)(void*)P + 8));
-		if ((A_0 & 1) != 0)
+		if ((flags & 1) != 0)
 		{
 			delete(P, 20);
 		}
@@ -202,7 +202,7 @@ internal partial class Module1
 		*_Where = (int*)((nint)(void*)*_Where + (_Off << 2));
 	}
 
-	internal unsafe static std._Really_trivial_ptr_iterator_tag* ahi(std._Really_trivial_ptr_iterator_tag* r, int** A_0, int** A_1)
+	internal unsafe static std._Really_trivial_ptr_iterator_tag* ahi(std._Really_trivial_ptr_iterator_tag* r, int** _First, int** _Last)
 	{
 		return r;
 	}
@@ -543,12 +543,12 @@ internal partial class Module1
 	}
 
 	/// <summary>
-	/// Clears the array, and deletes it only when bit 0 of A_0 is set.
+	/// Clears the array, and deletes it only when bit 0 of flags is set.
 	/// </summary>
-	internal unsafe static void* akc(RoofCalc.RoofMath.CPolygonArray* _This, uint A_0)
+	internal unsafe static void* akc(RoofCalc.RoofMath.CPolygonArray* _This, uint flags)
 	{
 		ajz(_This);
-		if ((A_0 & 1) != 0)
+		if ((flags & 1) != 0)
 		{
 			delete(_This, 12);
 		}

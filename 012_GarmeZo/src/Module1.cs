@@ -249,7 +249,7 @@ internal partial class Module1
 	}
 
 	[SpecialName]
-	internal unsafe static _Container_base12* InitContainer(_Container_base12* a, _Container_base12* A_0)
+	internal unsafe static _Container_base12* InitContainer(_Container_base12* a, _Container_base12* _Right)
 	{
 		*(int*)a = 0;
 		return a;
@@ -277,7 +277,7 @@ internal partial class Module1
 	{
 	}
 
-	internal unsafe static void AdoptNone(_Iterator_base0* a, void* A_0)
+	internal unsafe static void AdoptNone(_Iterator_base0* a, void* _Parent)
 	{
 	}
 
@@ -660,7 +660,7 @@ internal partial class Module1
 		return _Val;
 	}
 
-	internal unsafe static db* InitPointPair(db* a, _Zero_then_variadic_args_t A_0)
+	internal unsafe static db* InitPointPair(db* a, _Zero_then_variadic_args_t tag)
 	{
 		*(int*)a = 0;
 		*(int*)((nint)a + 4) = 0;
@@ -685,7 +685,7 @@ internal partial class Module1
 		return a;
 	}
 
-	internal unsafe static void DestroyPointsTagged(CPolygonPoint* A_0, CPolygonPoint* A_1, cw* A_2, cl A_3)
+	internal unsafe static void DestroyPointsTagged(CPolygonPoint* _First, CPolygonPoint* _Last, cw* _Al, cl tag)
 	{
 	}
 
