@@ -234,7 +234,7 @@ namespace Brivelin.CyNcStruct
                 // of 3 flips the solid and a count of 2 does not.
                 if ((cntMirrow % 2) != 0)
                 {
-                    this.mSolid.L();
+                    this.mSolid.Revert();
                 }
             }
             return (true);

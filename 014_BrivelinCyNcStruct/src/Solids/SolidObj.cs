@@ -73,7 +73,7 @@ namespace Brivelin.CyNcStruct.Solids
     /// Spiegelt den Solid: die Orientierung der Facetten wird umgekehrt, wie nach einer
     /// Transformation mit ungerader Anzahl von Spiegelungen nötig.
     /// </summary>
-    internal void L()
+    internal void Revert()
     {
       if(this.mCySolid != null) this.mCySolid.Revert();
     }
