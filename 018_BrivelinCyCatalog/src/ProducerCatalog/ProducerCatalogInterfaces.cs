@@ -265,7 +265,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
         /// Set to Pattern for entries from GetDocNamesPath and to Media for entries from
         /// GetDocNames.
         /// </summary>
-        private QP _catalogType;
+        private ProducerCatalogDesignerType _catalogType;
 
         public	ProducerCatalogDesignerInfo()
         {
@@ -288,7 +288,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
             set {_mediaPath = value;}
         }
 
-        public QP CatalogType
+        public ProducerCatalogDesignerType CatalogType
         {
             get {return _catalogType;}
             set {_catalogType = value;}
@@ -465,7 +465,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                             ProducerCatalogDesignerInfo info = new ProducerCatalogDesignerInfo();
                             info.Name     = name;
                             info.MediaPath= mediaValue;
-                            info.CatalogType = QP.Pattern;
+                            info.CatalogType = ProducerCatalogDesignerType.Pattern;
                             returnList.Add(info);
                         }
                     }
@@ -625,7 +625,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
                             ProducerCatalogDesignerInfo info = new ProducerCatalogDesignerInfo();
                             info.Name = name;
                             info.MediaPath = path;
-                            info.CatalogType = QP.Media;
+                            info.CatalogType = ProducerCatalogDesignerType.Media;
                             returnList.Add(info);
                         }
                     }

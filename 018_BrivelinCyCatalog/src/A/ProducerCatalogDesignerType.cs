@@ -3,7 +3,7 @@ namespace A
     /// <summary>
     /// Kind of a producer catalog designer entry: a pattern document or a media file.
     /// </summary>
-    internal enum QP
+    internal enum ProducerCatalogDesignerType
     {
         Pattern,
         Media
