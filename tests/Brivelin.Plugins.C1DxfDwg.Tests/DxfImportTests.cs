@@ -11,7 +11,7 @@ using Xunit;
 namespace Brivelin.Plugins.C1DxfDwg.Tests
 {
     /// <summary>
-    /// The import's conversion (A.DB, as the import dialog drives it) of a DXF read by the CAD library.
+    /// The import's conversion (A.CadEntityConverter, as the import dialog drives it) of a DXF read by the CAD library.
     /// </summary>
     public class DxfImportTests
     {
@@ -30,7 +30,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Tests
             {
                 CADImage image = new CADImage();
                 image.LoadFromFile(file);
-                Type dbType = Assembly.Load("Brivelin.Plugins.C1DxfDwg").GetType("A.DB", true);
+                Type dbType = Assembly.Load("Brivelin.Plugins.C1DxfDwg").GetType("A.CadEntityConverter", true);
                 object db = Activator.CreateInstance(dbType, BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic, null,
                     new object[] { null, image, 1.0 }, null);
                 MethodInfo convert = dbType.GetMethod("CADEntToV2DObj");

@@ -28,7 +28,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
     /// </summary>
     public class ImportDlg2 : Form
     {
-        private DB converter;
+        private CadEntityConverter converter;
         private IView view;
         /// <summary>
         /// Shared across dialog instances; holds the scale of the last 2D view that the import was
@@ -92,7 +92,7 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
                 }
 
                 num = viewScaleDlg.ScaleFactor;
-                this.converter = new DB(this.view, this.cadViewer.Image, num);
+                this.converter = new CadEntityConverter(this.view, this.cadViewer.Image, num);
                 CADImage image = this.cadViewer.Image;
                 CADEntityProc cADEntityProc = new CADEntityProc(this.ProcessEntity);
                 CADIterate iterOpt = this.converter.CADIterate;

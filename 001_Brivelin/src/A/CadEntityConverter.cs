@@ -14,7 +14,7 @@ using Brivelin.PrilaZo;
 // 사이코어 2D 엔진에 대한 자료변환 모듈과 제어 모듈
 namespace A
 {
-    internal class DB
+    internal class CadEntityConverter
     {
         private const double Tolerance = 0.00001;
         private IView m_View = null;
@@ -28,7 +28,7 @@ namespace A
 
         public V2DObjectList DV2DObjList = new V2DObjectList();
 
-        public DB(IView View, CADImport.CADImage CImg, double dShrink)
+        public CadEntityConverter(IView View, CADImport.CADImage CImg, double dShrink)
         {
             this.m_View = View;
             this.m_Image = CImg;
@@ -198,10 +198,10 @@ namespace A
 
         private bool CheckView(CADImport.DPoint Point)
         { // 점이 도면 범위 내에 있는가?
-            if (Point.X < this.m_TopLeft.X - DB.Tolerance) return false;
-            if (Point.Y > this.m_TopLeft.Y + DB.Tolerance) return false;
-            if (Point.X > this.m_BottomRight.X + DB.Tolerance) return false;
-            if (Point.Y < this.m_BottomRight.Y - DB.Tolerance) return false;
+            if (Point.X < this.m_TopLeft.X - CadEntityConverter.Tolerance) return false;
+            if (Point.Y > this.m_TopLeft.Y + CadEntityConverter.Tolerance) return false;
+            if (Point.X > this.m_BottomRight.X + CadEntityConverter.Tolerance) return false;
+            if (Point.Y < this.m_BottomRight.Y - CadEntityConverter.Tolerance) return false;
 
             return true;
         }
