@@ -65,7 +65,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         {
             // The base constructor copies the inherited state first. This call then copies the
             // drag fields, so the order matches CopyValuesFrom.
-            YL(this, source);
+            CopyFields(this, source);
         }
 
         /// <summary>
@@ -95,27 +95,27 @@ namespace Brivelin.AECPlus.Elements.Roof
         }
 
         /// <summary>
-        /// Copies every persisted field from M into L. Both arguments must be non-null.
+        /// Copies every persisted field from source into target. Both arguments must be non-null.
         /// mTempFirstDistance is left unchanged.
         /// </summary>
-        private static void YL(RoofDraggMainProperties L, RoofDraggMainProperties M)
+        private static void CopyFields(RoofDraggMainProperties target, RoofDraggMainProperties source)
         {
-            L.mDraggType = M.mDraggType;
-            L.mOverhang = M.mOverhang;
-            L.mDisToStart = M.mDisToStart;
-            L.mDisToEnd = M.mDisToEnd;
+            target.mDraggType = source.mDraggType;
+            target.mOverhang = source.mOverhang;
+            target.mDisToStart = source.mDisToStart;
+            target.mDisToEnd = source.mDisToEnd;
 
-            L.mIsTileRowLeft = M.mIsTileRowLeft;
-            L.mDisTileRowLeft = M.mDisTileRowLeft;
-            L.mIsTileRowRight = M.mIsTileRowRight;
-            L.mDisTileRowRight = M.mDisTileRowRight;
-            L.mDraggDistSide = M.mDraggDistSide;
-            L.mDraggDistFront = M.mDraggDistFront;
+            target.mIsTileRowLeft = source.mIsTileRowLeft;
+            target.mDisTileRowLeft = source.mDisTileRowLeft;
+            target.mIsTileRowRight = source.mIsTileRowRight;
+            target.mDisTileRowRight = source.mDisTileRowRight;
+            target.mDraggDistSide = source.mDraggDistSide;
+            target.mDraggDistFront = source.mDraggDistFront;
 
-            L.mIsCircaOverhang = M.mIsCircaOverhang;
-            L.mCircaOverhang = M.mCircaOverhang;
-            L.mFirstDistance = M.mFirstDistance;
-            L.mCountTileRows = M.mCountTileRows;
+            target.mIsCircaOverhang = source.mIsCircaOverhang;
+            target.mCircaOverhang = source.mCircaOverhang;
+            target.mFirstDistance = source.mFirstDistance;
+            target.mCountTileRows = source.mCountTileRows;
         }
 
         /// <summary>
@@ -133,7 +133,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             if (null == destProp) throw new BaseArgumentException(
                 "destination object is not of type 'RoofDraggMainProperties'", "destination");
             base.CopyValuesTo(destination);
-            YL(destProp, this);
+            CopyFields(destProp, this);
         }
         public override void CopyValuesFrom(CyDialogData source)
         {
@@ -145,7 +145,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             if (null == srcProp) throw new BaseArgumentException(
                 "destination object is not of type 'RoofDraggMainProperties'", "source");
             base.CopyValuesFrom(source);
-            YL(this, srcProp);
+            CopyFields(this, srcProp);
         }
         /// <summary>
         /// adds the given pages to the dialog

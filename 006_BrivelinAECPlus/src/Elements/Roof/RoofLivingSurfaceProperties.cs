@@ -42,8 +42,8 @@ namespace Brivelin.AECPlus.Elements.Roof
         /// <param name="source">RoofSurfaceProperties</param>
         public RoofLivingSurfaceProperties(RoofLivingSurfaceProperties source) : base(source)
         {
-            // YL is empty, so the copy keeps only the state of the base classes.
-            RoofLivingSurfaceProperties.YL(this, source);
+            // CopyFields is empty, so the copy keeps only the state of the base classes.
+            RoofLivingSurfaceProperties.CopyFields(this, source);
         }
 
         #endregion Copy Constructor
@@ -64,10 +64,10 @@ namespace Brivelin.AECPlus.Elements.Roof
         #region Methods
 
         /// <summary>
-        /// Copies this class's own values from M into L. There are none, so it does nothing. It
+        /// Copies this class's own values from source into target. There are none, so it does nothing. It
         /// takes the target first and the source second.
         /// </summary>
-        private static void YL(RoofLivingSurfaceProperties L, RoofLivingSurfaceProperties M)
+        private static void CopyFields(RoofLivingSurfaceProperties target, RoofLivingSurfaceProperties source)
         {
         }
 
@@ -99,7 +99,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             //Base
             base.CopyValuesTo(destination);
 
-            RoofLivingSurfaceProperties.YL(aRoofLivingSurfaceProperties, this);
+            RoofLivingSurfaceProperties.CopyFields(aRoofLivingSurfaceProperties, this);
         }
         /// <summary>
         /// Copy property values from another one
@@ -127,7 +127,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             base.CopyValuesFrom(source);
 
             // Runs after the base copy, so values set at this level take priority.
-            RoofLivingSurfaceProperties.YL(this, aRoofLivingSurfaceProperties);
+            RoofLivingSurfaceProperties.CopyFields(this, aRoofLivingSurfaceProperties);
         }
         /// <summary>
         /// Cloning this PropertyObject

@@ -36,8 +36,8 @@ namespace Brivelin.AECPlus.Elements.Roof
         public RoofOuterSurfaceProperties(RoofOuterSurfaceProperties source)
             : base(source)
         {
-            // YL is empty, so only the base class state carries over.
-            RoofOuterSurfaceProperties.YL(this, source);
+            // CopyFields is empty, so only the base class state carries over.
+            RoofOuterSurfaceProperties.CopyFields(this, source);
         }
         /// <summary>
         /// Serialization ctor
@@ -49,10 +49,10 @@ namespace Brivelin.AECPlus.Elements.Roof
 
         #region Methods
         /// <summary>
-        /// Copies this class's own values from M into L. There are none, so it does nothing. It
+        /// Copies this class's own values from source into target. There are none, so it does nothing. It
         /// takes the target first and the source second.
         /// </summary>
-        private static void YL(RoofOuterSurfaceProperties L, RoofOuterSurfaceProperties M)
+        private static void CopyFields(RoofOuterSurfaceProperties target, RoofOuterSurfaceProperties source)
         {
         }
 
@@ -84,7 +84,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             //Base
             base.CopyValuesTo(destination);
 
-            RoofOuterSurfaceProperties.YL(aRoofOuterSurfaceProperties, this);
+            RoofOuterSurfaceProperties.CopyFields(aRoofOuterSurfaceProperties, this);
         }
         /// <summary>
         /// Copy property values from another one
@@ -111,7 +111,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             //Base
             base.CopyValuesFrom(source);
 
-            RoofOuterSurfaceProperties.YL(this, aRoofOuterSurfaceProperties);
+            RoofOuterSurfaceProperties.CopyFields(this, aRoofOuterSurfaceProperties);
         }
         /// <summary>
         /// Cloning this PropertyObject

@@ -99,7 +99,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         public RoofSectionProperties(RoofSectionProperties source)
             : base(source)
         {
-            YL(this, source);
+            CopyFields(this, source);
         }
         protected RoofSectionProperties(SerializationInfo info, StreamingContext context)
             : base(info, context)
@@ -118,11 +118,11 @@ namespace Brivelin.AECPlus.Elements.Roof
         }
         #endregion
 
-        private static void YL(RoofSectionProperties L, RoofSectionProperties M)
+        private static void CopyFields(RoofSectionProperties target, RoofSectionProperties source)
         {
             // The section is cloned so that a copy never shares section state with its source. The
             // source data must not be null.
-            L.data = M.data.Clone() as Brivelin.AECPlus.BatiRoof.Section;
+            target.data = source.data.Clone() as Brivelin.AECPlus.BatiRoof.Section;
         }
 
         #region ICloneable Members

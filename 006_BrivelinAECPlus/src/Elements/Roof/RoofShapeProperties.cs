@@ -109,31 +109,31 @@ namespace Brivelin.AECPlus.Elements.Roof
         {
             return new RoofShapeProperties(this);
         }
-        private static void YL(RoofShapeProperties L, RoofShapeProperties M)
+        private static void CopyFields(RoofShapeProperties target, RoofShapeProperties source)
         {
             // Uses the non-short-circuit &, so both operands are evaluated. A null on either side
             // skips the copy without throwing. This is what happens when the other object is not a
             // RoofShapeProperties.
-            if (L != null & M != null)
+            if (target != null & source != null)
             {
                 // The roof buffer is shared by reference, not cloned.
-                L.theRoofBuffer = M.theRoofBuffer;
-                L.isMergeGroupElement = M.isMergeGroupElement;
-                L.isFreeTimberWork = M.isFreeTimberWork;
-                L.theDialogIsActive = M.theDialogIsActive;
-                L.ClearBuffer();
+                target.theRoofBuffer = source.theRoofBuffer;
+                target.isMergeGroupElement = source.isMergeGroupElement;
+                target.isFreeTimberWork = source.isFreeTimberWork;
+                target.theDialogIsActive = source.theDialogIsActive;
+                target.ClearBuffer();
             }
         }
 
         public override void CopyValuesTo(CyDialogData destination)
         {
             base.CopyValuesTo(destination);
-            YL(destination as RoofShapeProperties, this);
+            CopyFields(destination as RoofShapeProperties, this);
         }
         public override void CopyValuesFrom(CyDialogData source)
         {
             base.CopyValuesFrom(source);
-            YL(this, source as RoofShapeProperties);
+            CopyFields(this, source as RoofShapeProperties);
         }
         #endregion
 

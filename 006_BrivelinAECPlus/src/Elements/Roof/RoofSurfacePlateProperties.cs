@@ -42,8 +42,8 @@ namespace Brivelin.AECPlus.Elements.Roof
         /// <param name="source">RoofSurfaceProperties</param>
         public RoofSurfacePlateProperties(RoofSurfacePlateProperties source) : base(source)
         {
-            // YL holds no copy logic, so only the base class state is copied.
-            RoofSurfacePlateProperties.YL(this, source);
+            // CopyFields holds no copy logic, so only the base class state is copied.
+            RoofSurfacePlateProperties.CopyFields(this, source);
         }
 
         #endregion Copy Constructor
@@ -62,10 +62,10 @@ namespace Brivelin.AECPlus.Elements.Roof
         #region Methods
 
         /// <summary>
-        /// Copies this class's own values from M into L. It has none yet, so it does nothing. It
+        /// Copies this class's own values from source into target. It has none yet, so it does nothing. It
         /// takes the target first and the source second.
         /// </summary>
-        private static void YL(RoofSurfacePlateProperties L, RoofSurfacePlateProperties M)
+        private static void CopyFields(RoofSurfacePlateProperties target, RoofSurfacePlateProperties source)
         {
         }
 
@@ -96,7 +96,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             //Base
             base.CopyValuesTo(destination);
 
-            RoofSurfacePlateProperties.YL(aRoofDormerSurfaceProperties, this);
+            RoofSurfacePlateProperties.CopyFields(aRoofDormerSurfaceProperties, this);
         }
         /// <summary>
         /// Copy property values from another one
@@ -123,8 +123,8 @@ namespace Brivelin.AECPlus.Elements.Roof
             //Base
             base.CopyValuesFrom(source);
 
-            // The base values are copied first, then YL copies this class's own values.
-            RoofSurfacePlateProperties.YL(this, aRoofDormerSurfaceProperties);
+            // The base values are copied first, then CopyFields copies this class's own values.
+            RoofSurfacePlateProperties.CopyFields(this, aRoofDormerSurfaceProperties);
         }
         /// <summary>
         /// Cloning this PropertyObject

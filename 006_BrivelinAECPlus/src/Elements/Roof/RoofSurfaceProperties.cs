@@ -34,7 +34,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         public RoofSurfaceProperties(RoofSurfaceProperties source)
             : base(source)
         {
-            YL(this, source);
+            CopyFields(this, source);
 
         }
 
@@ -48,10 +48,10 @@ namespace Brivelin.AECPlus.Elements.Roof
         }
 
 
-        private static void YL(RoofSurfaceProperties L, RoofSurfaceProperties M)
+        private static void CopyFields(RoofSurfaceProperties target, RoofSurfaceProperties source)
         {
             // The parent roof is shared by reference, not cloned.
-            L.parentRoofReference = M.parentRoofReference;
+            target.parentRoofReference = source.parentRoofReference;
 
         }
         public override void CopyValuesTo(CyDialogData destination)
@@ -65,7 +65,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             if (null == destProp) throw new BaseArgumentException(
                 "destination object is not of type 'RoofSurfaceProperties'", "destination");
             base.CopyValuesTo(destination);
-            YL(destProp, this);
+            CopyFields(destProp, this);
         }
         public override void CopyValuesFrom(CyDialogData source)
         {
@@ -75,7 +75,7 @@ namespace Brivelin.AECPlus.Elements.Roof
             if (null == srcProp) throw new BaseArgumentException(
                 "destination object is not of type 'RoofSurfaceProperties'", "source");
             base.CopyValuesFrom(source);
-            YL(this, srcProp);
+            CopyFields(this, srcProp);
         }
         /// <summary>
         /// adds the given pages to the dialog
