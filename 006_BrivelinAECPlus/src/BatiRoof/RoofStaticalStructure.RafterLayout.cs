@@ -301,7 +301,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 Matrix34 globalMatrix = crease.GetGlobalMatrix();
                 // The crease matrix and its inverse must be set before TiePiecePlacement and before the rays are
                 // transformed, because both read these temp fields.
-                crease.tempGlobalMatrix = BaseBeamArea.YL(crease);
+                crease.tempGlobalMatrix = BaseBeamArea.GetFrame(crease);
                 crease.tempGlobalMatrixInv = Matrix34.Invert(crease.tempGlobalMatrix);
                 crease.ComputeRoofSurfaceParameters();
                 double tolerance = 0.0001;

@@ -103,7 +103,7 @@ namespace Brivelin.AECPlus.Elements.Beams
         }
 
         /// <summary>The frame of an area on the crease: the crease's global matrix.</summary>
-        internal static Matrix34 YL(BaseRoofCrease crease)
+        internal static Matrix34 GetFrame(BaseRoofCrease crease)
         {
             return crease.GetGlobalMatrix();
         }
