@@ -28,7 +28,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     return;
                 }
 
-                Brivelin.CyCore.Collections.BaseObjectCollList elements = this.hz.FindChildren(typeof(Brivelin.AECPlus.Elements.Beams.BeamAngleValley), true);
+                Brivelin.CyCore.Collections.BaseObjectCollList elements = this.roof.FindChildren(typeof(Brivelin.AECPlus.Elements.Beams.BeamAngleValley), true);
                 if (progress != null)
                 {
                     progress.OverallText = ResourceHelper.GetString(A.SL.L(196807));
@@ -117,7 +117,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     {
                         // The translation is multiplied onto the current matrix, so running this
                         // pass twice on the same node lifts it twice.
-                        itemBeam.Bough.TransformCoordinates(true, itemBeam.Bough.Matrix * Brivelin.CyMath.Matrix34.Translation(0, 0, this.hz.GetLevelZ()));
+                        itemBeam.Bough.TransformCoordinates(true, itemBeam.Bough.Matrix * Brivelin.CyMath.Matrix34.Translation(0, 0, this.roof.GetLevelZ()));
                     }
                     itemBeam.ConstructSolidGeometry();
                     if (progress != null)
@@ -127,7 +127,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 }
 
                 // Compute Valley Boards
-                Brivelin.CyCore.Collections.BaseObjectCollList boards = this.hz.FindChildren(typeof(Brivelin.AECPlus.Elements.Beams.BeamValleyBoard), true);
+                Brivelin.CyCore.Collections.BaseObjectCollList boards = this.roof.FindChildren(typeof(Brivelin.AECPlus.Elements.Beams.BeamValleyBoard), true);
                 elementList.Clear();
                 foreach (Brivelin.AECPlus.Elements.Beams.BeamValleyBoard itemBoard in boards)
                 {
@@ -213,7 +213,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 {
                     if (itemBoard.IsManuel(ComponentManuelFlags.geometrical) == false)
                     {
-                        itemBoard.Bough.TransformCoordinates(true, itemBoard.Bough.Matrix * Brivelin.CyMath.Matrix34.Translation(0, 0, this.hz.GetLevelZ()));
+                        itemBoard.Bough.TransformCoordinates(true, itemBoard.Bough.Matrix * Brivelin.CyMath.Matrix34.Translation(0, 0, this.roof.GetLevelZ()));
                     }
                     itemBoard.ConstructSolidGeometry();
                     if (progress != null)
@@ -261,7 +261,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 }
 
                 // create boards for dormer-roof-surfaces
-                Brivelin.CyCore.Collections.BaseObjectCollList elements = this.hz.FindChildren(typeof(Brivelin.AECPlus.Elements.Roof.BaseRoofSurface), true);
+                Brivelin.CyCore.Collections.BaseObjectCollList elements = this.roof.FindChildren(typeof(Brivelin.AECPlus.Elements.Roof.BaseRoofSurface), true);
                 // First pass: only curved surfaces that come from a dormer yield valley boards.
                 foreach (Brivelin.AECPlus.Elements.Roof.BaseRoofSurface roofSurface in elements)
                 {
@@ -290,12 +290,12 @@ namespace Brivelin.AECPlus.BatiRoof
                                                         // properties and the name set below does not touch
                                                         // the shared defaults.
                                                         Brivelin.AECPlus.Elements.Beams.BeamValleyBoardProperties props = (boardProps.Clone() as Brivelin.AECPlus.Elements.Beams.BeamValleyBoardProperties);
-                                                        Brivelin.AECPlus.Elements.Beams.BeamValleyBoard board = new Brivelin.AECPlus.Elements.Beams.BeamValleyBoard(this.hz.Document, props);
-                                                        if (this.hz != null)
+                                                        Brivelin.AECPlus.Elements.Beams.BeamValleyBoard board = new Brivelin.AECPlus.Elements.Beams.BeamValleyBoard(this.roof.Document, props);
+                                                        if (this.roof != null)
                                                         {
                                                             // Boards take material slot 7 of the roof
                                                             // properties, the same slot as hips and valleys.
-                                                            board.CopyMaterialFrom((Brivelin.CyAEC.Materials.AECMaterial)this.hz.RoofProps.Materials[7]);
+                                                            board.CopyMaterialFrom((Brivelin.CyAEC.Materials.AECMaterial)this.roof.RoofProps.Materials[7]);
                                                         }
                                                         props.Bough.Name = ResourceHelper.GetString(A.SL.L(198148));
 
@@ -308,7 +308,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                                             board.Bough = tree.Root.AddClient(node);
                                                             // The node is moved up to the level height by a
                                                             // movement, not by changing its coordinates.
-                                                            board.Bough.Movements.Add(new Brivelin.CyNcStruct.NcMovementTranslation(new Brivelin.CyMath.Vector3(0, 0, hz.GetLevelZ())));
+                                                            board.Bough.Movements.Add(new Brivelin.CyNcStruct.NcMovementTranslation(new Brivelin.CyMath.Vector3(0, 0, roof.GetLevelZ())));
                                                         }
                                                         // The board is added to the surface's enclosing roof
                                                         // section, not to the surface itself.
@@ -365,8 +365,8 @@ namespace Brivelin.AECPlus.BatiRoof
                                             prop.BotGroove = false; 
                                             prop.GroundMove = true;
                                             prop.DeepMove = false;
-                                            prop.Width  = this.hz.RoofProps.SizeHipValleyRafter.x;
-                                            prop.Height = this.hz.RoofProps.SizeHipValleyRafter.y;
+                                            prop.Width  = this.roof.RoofProps.SizeHipValleyRafter.x;
+                                            prop.Height = this.roof.RoofProps.SizeHipValleyRafter.y;
 
                                             if (prop.IsValley == false)
                                             {
@@ -376,11 +376,11 @@ namespace Brivelin.AECPlus.BatiRoof
                                             {
                                                 prop.Bough.Name = ResourceHelper.GetString(A.SL.L(198208));
                                             }
-                                            Brivelin.AECPlus.Elements.Beams.BeamAngleValley beam = new Brivelin.AECPlus.Elements.Beams.BeamAngleValley(this.hz.Document, prop);
+                                            Brivelin.AECPlus.Elements.Beams.BeamAngleValley beam = new Brivelin.AECPlus.Elements.Beams.BeamAngleValley(this.roof.Document, prop);
 
-                                            if (this.hz != null)
+                                            if (this.roof != null)
                                             {
-                                                beam.CopyMaterialFrom((Brivelin.CyAEC.Materials.AECMaterial)this.hz.RoofProps.Materials[7]);
+                                                beam.CopyMaterialFrom((Brivelin.CyAEC.Materials.AECMaterial)this.roof.RoofProps.Materials[7]);
                                             }
 
                                             Brivelin.CyNcStruct.NcNode node = beam.GetNcNode(edge);
@@ -388,7 +388,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                             {
                                                 Brivelin.CyNcStruct.NcTree tree = new Brivelin.CyNcStruct.NcTree();
                                                 beam.Bough = tree.Root.AddClient(node);
-                                                beam.Bough.Movements.Add(new Brivelin.CyNcStruct.NcMovementTranslation(new Brivelin.CyMath.Vector3(0, 0, hz.GetLevelZ())));
+                                                beam.Bough.Movements.Add(new Brivelin.CyNcStruct.NcMovementTranslation(new Brivelin.CyMath.Vector3(0, 0, roof.GetLevelZ())));
                                             }                                           
                                             int z = (roofSurface.FindParent(typeof(Brivelin.AECPlus.Elements.Roof.BaseRoofSection)) as Brivelin.AECPlus.Elements.Roof.BaseRoofSection).AddChildElement(beam, false);
                                         }
@@ -508,7 +508,7 @@ namespace Brivelin.AECPlus.BatiRoof
             
             if (prPartRayXYZ.Dir.Length > 0.1)
             {
-                Brivelin.CyNcStruct.NcNode pTrussRafterNode = pBoardNodeLevel.CreateBeamNode(false, paKnotenName, prPartRayXYZ, Brivelin.CyNcStruct.eAxisPosture.YMajor, rpPartSection.x, rpPartSection.y, this.hz.MatRafter);
+                Brivelin.CyNcStruct.NcNode pTrussRafterNode = pBoardNodeLevel.CreateBeamNode(false, paKnotenName, prPartRayXYZ, Brivelin.CyNcStruct.eAxisPosture.YMajor, rpPartSection.x, rpPartSection.y, this.roof.MatRafter);
                 if (pTrussRafterNode != null)
                 {
                     pTrussRafterNode.Typ = pnTrussTyp;

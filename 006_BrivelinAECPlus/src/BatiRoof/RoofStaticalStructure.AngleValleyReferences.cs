@@ -257,7 +257,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                                             if (vrr != null)
                                             {
-                                                ds = this.hz.RoofProps.DefaultVergeProps.VisibleLength;
+                                                ds = this.roof.RoofProps.DefaultVergeProps.VisibleLength;
                                                 dsc = vrr.Info.ParentSurface.Crease.Overhang;
                                                 if (dsc < ds)
                                                 {
@@ -580,7 +580,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
         private bool CollectEdgeRays(out RayXYZArray eaveVergeRays, out RayXYZArray valleyRays)
         {
-            BaseObjectCollList nsl = this.hz.FindChildren(typeof(BaseRoofSurface), true);
+            BaseObjectCollList nsl = this.roof.FindChildren(typeof(BaseRoofSurface), true);
             eaveVergeRays = new RayXYZArray();
             valleyRays = new RayXYZArray();
 
@@ -647,7 +647,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 eave_verg_ray.AddRange(valley_ray);
 
 
-                BaseObjectCollList niml = hz.FindChildren(typeof(BeamAngleValley), true);
+                BaseObjectCollList niml = roof.FindChildren(typeof(BeamAngleValley), true);
                 foreach (RayXYZ ncray in eave_verg_ray.Rays)
                 {
                     GarmeZoEdge nedg = ncray.Tag as GarmeZoEdge;

@@ -87,7 +87,7 @@ namespace Brivelin.AECPlus.BatiRoof
     }
    }
    //-----------------------------------------------------------------------------
-   foreach (BaseRoofSection section in hz.FindChildren(typeof(BaseRoofSection), true))
+   foreach (BaseRoofSection section in roof.FindChildren(typeof(BaseRoofSection), true))
    {
     // Purlins inside dormer shapes are left out of the section search.
     BaseObjectCollList localListPurlins = section.FindChildren(typeof(BeamPurlin), true, typeof(BaseDormerShape));
@@ -346,7 +346,7 @@ namespace Brivelin.AECPlus.BatiRoof
    // The planes and the upper point are worked out without the level height, so Z is raised by the
    // level before placing the saw. p1 stays unshifted; only the direction p2 - p1 is used, and the
    // shift makes it steeper.
-   double leveZ = hz.GetLevelZ();
+   double leveZ = roof.GetLevelZ();
    cutPlaneBoard.Point.z += leveZ;
    sawPlaneBoard.Point.z += leveZ;
    p2.z += leveZ;
@@ -378,7 +378,7 @@ namespace Brivelin.AECPlus.BatiRoof
    // References must be set first, because the board joints read roofEdgeReference from each
    // valley.
    AngelAndValleySetReferences();
-   BaseObjectCollList valleys = hz.FindChildren(typeof(BeamAngleValley), true);
+   BaseObjectCollList valleys = roof.FindChildren(typeof(BeamAngleValley), true);
    BaseObjectCollList hips = new BaseObjectCollList();
    BaseObjectCollList boards = new BaseObjectCollList();
    foreach (BeamAngleValley v in valleys)
@@ -395,7 +395,7 @@ namespace Brivelin.AECPlus.BatiRoof
      boards.Add(v);
     }
    }
-         boards.AddRange(hz.FindChildren(typeof(BeamValleyBoard), true));
+         boards.AddRange(roof.FindChildren(typeof(BeamValleyBoard), true));
    foreach (AECNcNodeElement beam in hips)
    {
     if (beam.IsManuel(ComponentManuelFlags.removed_CNC))

@@ -169,7 +169,7 @@ namespace Brivelin.AECPlus.BatiRoof
 		        }
 
 		        /* 2. Fore each BeamTiePiece in each section */
-                BaseObjectCollList sectionList = hz.FindChildren(typeof(BaseRoofSection), true);
+                BaseObjectCollList sectionList = roof.FindChildren(typeof(BaseRoofSection), true);
 		        foreach(BaseRoofSection section in sectionList)
 		        {
 			        /* now find tiepieces */
@@ -236,7 +236,7 @@ namespace Brivelin.AECPlus.BatiRoof
 	        try
 	        {
 		        /* find all tiepieces */
-                BaseObjectCollList TiePieceList = hz.FindChildren(typeof(BeamTiePiece), true);
+                BaseObjectCollList TiePieceList = roof.FindChildren(typeof(BeamTiePiece), true);
 		        /* for each tiepiece, compare with each purlins -> place CNC if needed*/
                 RayXYZArray purlinImplied = new RayXYZArray();
 		        IIBaseObjectEnumerator enumTiePiece = TiePieceList.GetEnumerator();
@@ -257,7 +257,7 @@ namespace Brivelin.AECPlus.BatiRoof
         internal BaseObjectCollList GetGeometricalJoints()
         {
             BaseObjectCollList cncList = new BaseObjectCollList();
-            IIBaseObjectEnumerator enumChildren = hz.FindChildren(null, true).GetEnumerator();
+            IIBaseObjectEnumerator enumChildren = roof.FindChildren(null, true).GetEnumerator();
             while (enumChildren.MoveNext())
             {
                 /* NcNode could be child of an element. */
@@ -297,7 +297,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
 
                 /* 2. find all MemberPurlin -> and place BeamTiePiece into  List*/
-                BaseObjectCollList purlinList = hz.FindChildren(typeof(BeamPurlin), true);
+                BaseObjectCollList purlinList = roof.FindChildren(typeof(BeamPurlin), true);
                 CreateCutJointsBetweenArringAndPurlin(purlinList);
                 CreateCutJointsOnRafterBoardEnds(purlinList);
                 GetPurlins1(purlinList);

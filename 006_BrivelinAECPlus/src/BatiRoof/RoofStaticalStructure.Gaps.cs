@@ -187,7 +187,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     continue;
                 }
                 BaseNcBeamProperties properties = new BaseNcBeamProperties(BeamTrimmerJoint.GetDefaultProperties(roofCrease, tag.Location), tag.Node);
-                joint = new BeamTrimmerJoint(this.hz.Document, properties);
+                joint = new BeamTrimmerJoint(this.roof.Document, properties);
                 joint.TiePieceLayerIndex = tag.JointIndex;
                 if (tag.Element != null)
                 {

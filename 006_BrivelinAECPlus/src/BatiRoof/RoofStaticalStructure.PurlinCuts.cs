@@ -277,20 +277,20 @@ namespace Brivelin.AECPlus.BatiRoof
             try
             {
                 RayXYZArray rayXYZArray = new RayXYZArray();
-                foreach (BaseRoofSection baseRoofSection in this.hz.FindChildren(typeof(BaseRoofSection), true))
+                foreach (BaseRoofSection baseRoofSection in this.roof.FindChildren(typeof(BaseRoofSection), true))
                 {
                     // The results of CollectPurlinAxes are not checked. A section that fails still lets the others
                     // be collected.
                     bool flag = this.CollectPurlinAxes(baseRoofSection, ref rayXYZArray);
                 }
                 bool flag2 = this.TrimAtIntersections(rayXYZArray);
-                foreach (BaseRoofCrease baseRoofCrease in this.hz.FindChildren(typeof(BaseRoofCrease), true))
+                foreach (BaseRoofCrease baseRoofCrease in this.roof.FindChildren(typeof(BaseRoofCrease), true))
                 {
                     baseRoofCrease.CreateOrUdatePurlins();
                 }
                 // Purlins are clipped before any saws, so joint and edge cuts work on trimmed
                 // rays.
-                this.hz.ClippPurlins(rayXYZArray);
+                this.roof.ClippPurlins(rayXYZArray);
                 // Joint saws run before edge saws, and PlaceEdgeSaw skips nodes whose clients
                 // already report a cut.
                 this.CutRayJoints(rayXYZArray);

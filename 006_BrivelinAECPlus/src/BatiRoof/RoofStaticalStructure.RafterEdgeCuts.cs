@@ -54,7 +54,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 double ang = 0.0;
                 Crease T_crease = T_NeighbourSurface.Crease.CreaseDataReference as Crease;
 
-                BaseRoofShape baseRoofShape = this.hz as BaseRoofShape;
+                BaseRoofShape baseRoofShape = this.roof as BaseRoofShape;
                 BaseRoofCrease ownCrease = baseRoofShape.FindRoofCrease(crease.BaseObjectReference);
                 BaseRoofCrease neighbourCrease = baseRoofShape.FindRoofCrease(T_crease.BaseObjectReference);
 
@@ -350,7 +350,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                     // The page plane is in global height, while the cut routine
                                     // adds levelZ itself. Subtracting the level here avoids adding
                                     // it twice.
-                                    pn.Point.z -= this.hz.GetLevelZ();
+                                    pn.Point.z -= this.roof.GetLevelZ();
                                     this.PlaceEdgeSaws(edge, nodes, pn, null, 0.0, levelZ);
                                 }
                             }
@@ -562,7 +562,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 // Verge creases get no edge cuts and no renaming.
                 if (!baseRoofCrease.CreaseProperties.Data.IsVerge)
                 {
-                    double levelZ = this.hz.GetLevelZ();
+                    double levelZ = this.roof.GetLevelZ();
                     RayXYZArray rafterAxisList = baseRoofCrease.tempRafterAxisList;
                     if (rafterAxisList != null && rafterAxisList.Count >= 1)
                     {

@@ -152,7 +152,7 @@ namespace Brivelin.AECPlus.BatiRoof
         {
             if (rays != null)
             {
-                double levelZ = hz.GetLevelZ();
+                double levelZ = roof.GetLevelZ();
                 IEnumerator enumerator = rays.Rays.GetEnumerator();
                 while (enumerator.MoveNext())
                 {
@@ -250,7 +250,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
                 divider.mAngleZ = 0.0;
 
-                BaseBeamArea beamArea = new BaseBeamArea(hz.Document, divideProperties, crease.tempGlobalMatrix);
+                BaseBeamArea beamArea = new BaseBeamArea(roof.Document, divideProperties, crease.tempGlobalMatrix);
                 roofSurface.AddChildElement(beamArea, false);
 
                 beamArea.ConstructSolidGeometry();
@@ -276,7 +276,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     RayXYZ rafterRay = (RayXYZ)rafterEnumerator.Current;
                     RafterPlacement tag = rafterRay.Tag as RafterPlacement;
                     BaseNcBeamProperties beamProperties = new BaseNcBeamProperties(tag.Rafter.BeamProperties, tag.Node);
-                    BeamRafter rafter = crease.CreateRafter(hz.Document, beamProperties);
+                    BeamRafter rafter = crease.CreateRafter(roof.Document, beamProperties);
                     int childIndex = beamArea.AddChildElement(rafter, false);
                 }
                 return beamArea;
@@ -473,7 +473,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     // The cut geometry is built at local height. The level offset is added both as
                     // a movement on the beam and to the ray origin stored in Tag, so both agree in
                     // world height.
-                    double levelZ = roofStaticalStructure.hz.GetLevelZ();
+                    double levelZ = roofStaticalStructure.roof.GetLevelZ();
                     rayEnumerator = cutRays.Rays.GetEnumerator();
                     while (rayEnumerator.MoveNext())
                     {
@@ -503,7 +503,7 @@ namespace Brivelin.AECPlus.BatiRoof
             try
             {
                 SectionUnionCollection sectionPairs = new SectionUnionCollection();
-                AECRoofElement roofElement = this.hz;
+                AECRoofElement roofElement = this.roof;
                 BaseObjectCollList sections = ((AECElement)roofElement).FindChildren(typeof(BaseRoofSection), true);
                 IIBaseObjectEnumerator sectionEnumerator = sections.GetEnumerator();
                 while (sectionEnumerator.MoveNext())

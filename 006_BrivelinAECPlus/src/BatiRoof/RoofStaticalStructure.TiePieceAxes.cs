@@ -32,7 +32,7 @@ namespace Brivelin.AECPlus.BatiRoof
             double width = tiePiece.Width;
             // Support height is taken from the level, so bottomZ is absolute. Example: level 3.0
             // and support 2.5 give 5.5.
-            double bottomZ = tiePiece.SupportHeight + this.hz.GetLevelZ();
+            double bottomZ = tiePiece.SupportHeight + this.roof.GetLevelZ();
             double topZ = bottomZ + tiePiece.Height;
             PlanePN startPlane = region.GetRafterEndPlane(region.FirstRafters, topZ, bottomZ, tiePiece);
             PlanePN endPlane = region.GetRafterEndPlane(region.SecondRafters, topZ, bottomZ, tiePiece);
@@ -50,11 +50,11 @@ namespace Brivelin.AECPlus.BatiRoof
             bool planeMissing = (startPlane == null) || (endPlane == null);
             if (startPlane == null)
             {
-               startPlane = region.GetReferenceEdgePlane(true, topZ, bottomZ, this.hz.GetLevelZ());
+               startPlane = region.GetReferenceEdgePlane(true, topZ, bottomZ, this.roof.GetLevelZ());
             }
             if (endPlane == null)
             {
-               endPlane = region.GetReferenceEdgePlane(false, topZ, bottomZ, this.hz.GetLevelZ());
+               endPlane = region.GetReferenceEdgePlane(false, topZ, bottomZ, this.roof.GetLevelZ());
             }
             // Last fallback: planes square to the axis at its origin and at origin + Dir, so the
             // axis keeps its default length of one Dir.
@@ -607,7 +607,7 @@ namespace Brivelin.AECPlus.BatiRoof
             RayXYZArray result = new RayXYZArray();
             for (int i = 0; i < groups.Count; i++)
             {
-               double height = (tiePieces[i].SupportHeight + this.hz.GetLevelZ()) + tiePieces[i].Height;
+               double height = (tiePieces[i].SupportHeight + this.roof.GetLevelZ()) + tiePieces[i].Height;
                // Ridge straps get no trimmers.
                bool createTrimmers = tiePieces[i].Type != eTiePieceType.eRidgeStraps;
                this.ClipTiePieceLayer(createTrimmers, outlines, section, height, i, groups[i], ref trimmerAxes);

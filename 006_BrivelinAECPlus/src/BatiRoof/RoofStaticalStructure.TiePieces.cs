@@ -162,7 +162,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
         public BaseObjectCollList TiePiecesInsertIntoRoof(BaseRoofSection rSection, RayXYZArray axisList)
         {
-            BaseObjectCollList existTieList = RoofStaticalStructure.GetAECBeamTiePieceCollByConditon(this.hz, rSection);
+            BaseObjectCollList existTieList = RoofStaticalStructure.GetAECBeamTiePieceCollByConditon(this.roof, rSection);
             return this.TiePiecesInsertIntoRoof(axisList, existTieList, true);
         }
 
@@ -211,7 +211,7 @@ namespace Brivelin.AECPlus.BatiRoof
             // Starts at -1, so the crease lookup is skipped until a tie supplies a valid index.
             int creaseI = -1;
             RayXYZArray rayXYZArray = new RayXYZArray();
-            double levelZ = this.hz.GetLevelZ();
+            double levelZ = this.roof.GetLevelZ();
             Vector3 vector = new Vector3(1.0, 0.0, 0.0);
             foreach (BeamTiePiece beamTiePiece in tieList)
             {
@@ -282,7 +282,7 @@ namespace Brivelin.AECPlus.BatiRoof
                     // Material slot 7 of the roof materials is used for new ties; if reading it
                     // fails, the error is logged and new ties get a null material.
                     int num2 = 7;
-                    material = (this.hz.RoofProps.Materials[num2] as AECMaterial);
+                    material = (this.roof.RoofProps.Materials[num2] as AECMaterial);
                 }
                 catch (Exception ex)
                 {
@@ -328,9 +328,9 @@ namespace Brivelin.AECPlus.BatiRoof
                         {
                             BaseNcBeamProperties data = new BaseNcBeamProperties(baseNcBeamProperties, ncNode);
                             Document document = null;
-                            if (this.hz != null)
+                            if (this.roof != null)
                             {
-                                document = this.hz.Document;
+                                document = this.roof.Document;
                             }
                             BeamTiePiece beamTiePiece = new BeamTiePiece(document, data);
                             beamTiePiece.CopyMaterialFrom(material);
@@ -414,7 +414,7 @@ namespace Brivelin.AECPlus.BatiRoof
         {
             try
             {
-                foreach (BaseRoofCrease roofCrease in this.hz.FindChildren(typeof(BaseRoofCrease), true))
+                foreach (BaseRoofCrease roofCrease in this.roof.FindChildren(typeof(BaseRoofCrease), true))
                 {
                     BaseObjectCollList baseObjectCollList = ComponentBaseUtils.FindChildrenOnlyNotGeometricManuel(roofCrease, typeof(BeamTrimmerJoint), true);
                     BaseObjectCollList baseObjectCollList2 = new BaseObjectCollList();

@@ -31,7 +31,7 @@ namespace Brivelin.AECPlus.BatiRoof
 		internal static  string resourceString1;
 		internal static string resourceString2;
 		internal static string resourceString3;
-		private AECRoofElement hz;
+		private AECRoofElement roof;
 		private BaseObjectCollList ia;
 
 		static RoofStaticalStructure()
@@ -40,7 +40,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
 		public RoofStaticalStructure(AECRoofElement roof)
 		{
-			this.hz = roof;
+			this.roof = roof;
 			
 			// Each string is fetched only while still null, so later instances reuse the cached
 			// text.
@@ -768,7 +768,7 @@ namespace Brivelin.AECPlus.BatiRoof
 			double x = referenceEdge.p2.x - referenceEdge.p1.x;
 			// Section frame: X runs along the reference edge from p1, and Z sits at the roof
 			// level.
-			Matrix34 matrix343 = Matrix34.RotationZ(-Util.Atan2(referenceEdge.p2.y - referenceEdge.p1.y, x)) * Matrix34.Translation(referenceEdge.p1.x, referenceEdge.p1.y, this.hz.GetLevelZ());
+			Matrix34 matrix343 = Matrix34.RotationZ(-Util.Atan2(referenceEdge.p2.y - referenceEdge.p1.y, x)) * Matrix34.Translation(referenceEdge.p1.x, referenceEdge.p1.y, this.roof.GetLevelZ());
 			Matrix34 matrix344 = Matrix34.Invert(matrix343);
 			RayXYZArray rayXYZArray = new RayXYZArray();
 			BaseObjectCollList baseObjectCollList2 = roofSection.FindChildren(typeof(BaseRoofCrease), true, typeof(BaseDormerShape));
@@ -814,7 +814,7 @@ namespace Brivelin.AECPlus.BatiRoof
 						if (j == baseObjectCollList2.Count - 1 && section.RidgePurlin != null && section.RidgePurlin.ToCreate && (double)section.RidgePurlin.Size.x > 0.0001 && (double)section.RidgePurlin.Size.y > 0.0001 && vSection2.CreaseReference is GarmeZoCrease)
 						{
 							// The constructed object is not kept here.
-							new TemplatePurlinRidge((RoofCrease)vSection2, ResourceHelper.GetString(A.SL.L(222138)), section.RidgePurlin.PlumbDis, this.hz.MatRidgePurlin);
+							new TemplatePurlinRidge((RoofCrease)vSection2, ResourceHelper.GetString(A.SL.L(222138)), section.RidgePurlin.PlumbDis, this.roof.MatRidgePurlin);
 							IIBaseObjectEnumerator enumerator = baseObjectCollList3.GetEnumerator();
 							try
 							{
