@@ -59,7 +59,7 @@ namespace Brivelin.AECPlus.BatiRoof
                   }
                }
     if (hasCut)
-     ia.Add(br);
+     changedElements.Add(br);
    }
    
    } catch (Exception ex) 
@@ -218,10 +218,10 @@ namespace Brivelin.AECPlus.BatiRoof
    // non-valley beam becomes null through the cast and returns early.
    if (listBoards != null)
     CreateCutJointsBetweenAngleValleyAndBoards(beam as BeamAngleValley, listBoards, ref createdCuts);
-   // The beam is recorded in ia only if at least one joint was fired, by either the purlin loop or
+   // The beam is recorded in changedElements only if at least one joint was fired, by either the purlin loop or
    // the board call.
    if (createdCuts)
-    ia.Add(beam);
+    changedElements.Add(beam);
    } catch (Exception ex) 
    {
     Logging.Log(this, ex.StackTrace, LoggingType.Fatal);
@@ -530,9 +530,9 @@ namespace Brivelin.AECPlus.BatiRoof
    NcNode p1 = null;
    NcNode boardCut = bdd.end.Bough;
    NcNode p2 = null;
-   if (!ia.Contains(bdd.end))
+   if (!changedElements.Contains(bdd.end))
    {
-    ia.Add(bdd.end);
+    changedElements.Add(bdd.end);
    }
    if (bdd.otherEnd != null && bdd.otherEnd.end != null)
    {
@@ -541,9 +541,9 @@ namespace Brivelin.AECPlus.BatiRoof
      return false;
     p2 = bdd.otherEnd.end.Bough;
     bdd.otherEnd.createdCut = true;
-    if (!ia.Contains(bdd.otherEnd.end))
+    if (!changedElements.Contains(bdd.otherEnd.end))
     {
-     ia.Add(bdd.otherEnd.end);
+     changedElements.Add(bdd.otherEnd.end);
     }
    }
 
@@ -568,9 +568,9 @@ namespace Brivelin.AECPlus.BatiRoof
 
      if (this.CalcAndCreateCutConcern(cutProjection, drillDiameterRafter, boardCut, p2, p1))
      {
-      if (!ia.Contains(neighbourCarrier.beam))
+      if (!changedElements.Contains(neighbourCarrier.beam))
       {
-       ia.Add(neighbourCarrier.beam);
+       changedElements.Add(neighbourCarrier.beam);
       }
      }
     }

@@ -201,8 +201,8 @@ namespace Brivelin.AECPlus.BatiRoof
 				        {
 					        // The Contains check keeps each element listed once, so it is rebuilt
 					        // only once.
-					        if(!ia.Contains(tiePiece))
-						        ia.Add(tiePiece);
+					        if(!changedElements.Contains(tiePiece))
+						        changedElements.Add(tiePiece);
 
 					        somethingInths_Section = true;
 				        }
@@ -213,8 +213,8 @@ namespace Brivelin.AECPlus.BatiRoof
 			        {
 				        foreach(RayXYZ purlinray in purlinArray.Rays)
 				        {
-					        if(!ia.Contains(purlinray.Tag as BaseObject))
-						        ia.Add(purlinray.Tag as BaseObject);
+					        if(!changedElements.Contains(purlinray.Tag as BaseObject))
+						        changedElements.Add(purlinray.Tag as BaseObject);
 				        }
 			        }
 
@@ -287,7 +287,7 @@ namespace Brivelin.AECPlus.BatiRoof
             {
                 // A fresh list is used on every run, so elements from an earlier run are not
                 // rebuilt again.
-                ia = new BaseObjectCollList();
+                changedElements = new BaseObjectCollList();
 
                 /* 1. Update geometrical nodes */
                 foreach (AECElement s in this.GetGeometricalJoints())
@@ -303,7 +303,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 GetPurlins1(purlinList);
 
                 // Every element gathered while placing joints is rebuilt once here.
-                foreach (AECElement s in ia)
+                foreach (AECElement s in changedElements)
                 {
                     s.ConstructSolidGeometry();
                 }

@@ -32,7 +32,7 @@ namespace Brivelin.AECPlus.BatiRoof
 		internal static string resourceString2;
 		internal static string resourceString3;
 		private AECRoofElement roof;
-		private BaseObjectCollList ia;
+		private BaseObjectCollList changedElements;
 
 		static RoofStaticalStructure()
 		{
