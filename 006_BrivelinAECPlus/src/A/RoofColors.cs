@@ -187,16 +187,16 @@ namespace A
 
     internal class PlanePair
     {
-        public PlanePN L;
-        public PlanePN M;
-        public object  go;
-        public object gp;
+        public PlanePN First;
+        public PlanePN Second;
+        public object  FirstEdge;
+        public object SecondEdge;
 
 
         public PlanePair(PlanePN P0, PlanePN P1)
         {
-            L = P0;
-            M = P1;
+            First = P0;
+            Second = P1;
         }
     }
 }

@@ -41,8 +41,8 @@ namespace A
         /// </summary>
         public TiePiecePlacement Copy()
         {
-            PlanePN firstPlane = Planes.L.Clone() as PlanePN;
-            PlanePN secondPlane = Planes.M.Clone() as PlanePN;
+            PlanePN firstPlane = Planes.First.Clone() as PlanePN;
+            PlanePN secondPlane = Planes.Second.Clone() as PlanePN;
             return new TiePiecePlacement(TiePiece, firstPlane, secondPlane, Parent);
         }
 
@@ -55,7 +55,7 @@ namespace A
             {
                 if (Planes != null)
                 {
-                    if (Planes.go != null || Planes.gp != null)
+                    if (Planes.FirstEdge != null || Planes.SecondEdge != null)
                     {
                         return true;
                     }

@@ -705,9 +705,9 @@ namespace Brivelin.AECPlus.BatiRoof
                      if (!edge.IsParallelTo(axisLine) && axisLine.p1.OnLineSegment(edge.p1, edge.p2, true))
                      {
                         Vector2 direction = edge.p2 - edge.p1;
-                        tag.Planes.L.Point = current.Org.Clone() as Vector3;
-                        tag.Planes.L.Normal = Vector3.Normalize(new Vector3(-direction.y, direction.x, 0.0));
-                        tag.Planes.go = edge;
+                        tag.Planes.First.Point = current.Org.Clone() as Vector3;
+                        tag.Planes.First.Normal = Vector3.Normalize(new Vector3(-direction.y, direction.x, 0.0));
+                        tag.Planes.FirstEdge = edge;
                         break;
                      }
                   }
@@ -718,9 +718,9 @@ namespace Brivelin.AECPlus.BatiRoof
                      if (!edge.IsParallelTo(axisLine) && axisLine.p2.OnLineSegment(edge.p1, edge.p2, true))
                      {
                         Vector2 direction = edge.p2 - edge.p1;
-                        tag.Planes.M.Point = current.End;
-                        tag.Planes.M.Normal = Vector3.Normalize(new Vector3(-direction.y, direction.x, 0.0));
-                        tag.Planes.gp = edge;
+                        tag.Planes.Second.Point = current.End;
+                        tag.Planes.Second.Normal = Vector3.Normalize(new Vector3(-direction.y, direction.x, 0.0));
+                        tag.Planes.SecondEdge = edge;
                         break;
                      }
                   }

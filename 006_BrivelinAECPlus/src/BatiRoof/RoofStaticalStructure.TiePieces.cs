@@ -107,13 +107,13 @@ namespace Brivelin.AECPlus.BatiRoof
                     // and joints can be reached from the node.
                     ncNode.Typ = 10010;
                     ncNode.Tag = axis;
-                    if (tiePiecePool.Planes.L != null)
+                    if (tiePiecePool.Planes.First != null)
                     {
-                        NcNode ncNode2 = CncSaws.CNC_PlaceSaw(ncNode, axis.Org, tiePiecePool.Planes.L, null, 0.0, false);
+                        NcNode ncNode2 = CncSaws.CNC_PlaceSaw(ncNode, axis.Org, tiePiecePool.Planes.First, null, 0.0, false);
                     }
-                    if (tiePiecePool.Planes.M != null)
+                    if (tiePiecePool.Planes.Second != null)
                     {
-                        NcNode ncNode3 = CncSaws.CNC_PlaceSaw(ncNode, axis.End, tiePiecePool.Planes.M, null, 0.0, false);
+                        NcNode ncNode3 = CncSaws.CNC_PlaceSaw(ncNode, axis.End, tiePiecePool.Planes.Second, null, 0.0, false);
                     }
                 }
                 return ncNode;
@@ -337,10 +337,10 @@ namespace Brivelin.AECPlus.BatiRoof
                             // The owning crease is found through the saw cut's XLinesJoin, bottom
                             // first, then top. If Bottom is null this line throws and the whole
                             // insert returns null.
-                            A.RafterPlacement xlinesJoin = tiePiecePool2.Planes.L.Tag as A.RafterPlacement;
+                            A.RafterPlacement xlinesJoin = tiePiecePool2.Planes.First.Tag as A.RafterPlacement;
                             if (xlinesJoin == null)
                             {
-                                xlinesJoin = (tiePiecePool2.Planes.M.Tag as A.RafterPlacement);
+                                xlinesJoin = (tiePiecePool2.Planes.Second.Tag as A.RafterPlacement);
                             }
                             if (xlinesJoin != null)
                             {
