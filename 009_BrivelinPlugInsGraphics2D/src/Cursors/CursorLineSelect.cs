@@ -30,7 +30,7 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
 
     public class CursorLineSelect : Cursor
     {
-        private CursorLineSelectFlags ci = CursorLineSelectFlags.line;
+        private CursorLineSelectFlags flags = CursorLineSelectFlags.line;
         
         /// <summary>
         /// A mixed list of selected objects, including Line3, TargetLine, BaseLine, Triangle3List,
@@ -56,16 +56,16 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
                     // tool is a ToolLineNestable.
                     lineWidth = 2;
 
-                    if ((this.ci & CursorLineSelectFlags.line) != 0)
+                    if ((this.flags & CursorLineSelectFlags.line) != 0)
                         drawLineSelectedObjects();
 
-                    if ((this.ci & CursorLineSelectFlags.line) != 0)
+                    if ((this.flags & CursorLineSelectFlags.line) != 0)
                         drawLineOverDependency();
 
-                    if ((this.ci & CursorLineSelectFlags.line) != 0)
+                    if ((this.flags & CursorLineSelectFlags.line) != 0)
                         drawSelectedObjects();
 
-                    if ((this.ci & CursorLineSelectFlags.plane) != 0)
+                    if ((this.flags & CursorLineSelectFlags.plane) != 0)
                         drawPlaneSelectedObjects();
                 }
                 // The base draw runs even for other tools, so the lines cleared above get flushed.
@@ -316,8 +316,8 @@ namespace Brivelin.PlugIns.Graphics2D.Cursors
 
         public CursorLineSelectFlags cursorFlags
         {
-            get { return this.ci; }
-            set { this.ci = value; }
+            get { return this.flags; }
+            set { this.flags = value; }
         }
     }
 }
