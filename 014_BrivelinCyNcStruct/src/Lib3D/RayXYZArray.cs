@@ -9,10 +9,10 @@ namespace Brivelin.CyNcStruct.Lib3D
 {
 	public class RayXYZArray
 	{
-		private ArrayList L;
+		private ArrayList mRays;
 		public RayXYZArray()
 		{
-			L = new ArrayList();
+			mRays = new ArrayList();
 		}
 		/// <summary>
 		/// Sorts the rays by the x of their origin
@@ -49,26 +49,26 @@ namespace Brivelin.CyNcStruct.Lib3D
 		{
 			get
 			{
-				return L.Count;
+				return mRays.Count;
 			}
 		}
 		public RayXYZ Item(int i)
 		{
-			return L[i] as RayXYZ;
+			return mRays[i] as RayXYZ;
 		}
 		public void Add(RayXYZ r)
 		{
-			int i = L.Add(r);
+			int i = mRays.Add(r);
 		}
 		public void AddRange(RayXYZArray rays)
 		{
-			L.AddRange(rays.L);
+			mRays.AddRange(rays.mRays);
 		}
 		public ArrayList Rays
 		{
 			get
 			{
-				return L;
+				return mRays;
 			}
 		}
 	}
