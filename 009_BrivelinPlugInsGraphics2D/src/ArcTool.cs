@@ -16,7 +16,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 	/// </summary>
 	public class ArcTool : CyCore.Tools.ToolArc {
 		
-		readonly CyCore.Graphics2D.Filled2DProperties L;
+		readonly CyCore.Graphics2D.Filled2DProperties arcProps;
 
 		public ArcTool(Document doc, BFoil foil, string undoText, Cursor cursor, ExclusiveMode exclusiveMode, int nPoints, ArcType arcType) : base(doc, foil, undoText, cursor, exclusiveMode, nPoints, arcType, true) {
 
@@ -24,9 +24,9 @@ namespace Brivelin.PlugIns.Graphics2D {
 
 			// Reuses the shared base properties for arcs directly, not a copy, so edits made
 			// through Props or Properties change that shared object.
-			this.L = Application.BaseProps.FindBaseProperties(typeof(BaseArc), 0) as CyCore.Graphics2D.Filled2DProperties;
-			if (L == null) {
-				L = new CyCore.Graphics2D.Filled2DProperties(typeof(CyCore.Graphics2D.BaseArc), 0, CyCore.Graphics2D.Filled2DType.Arc);
+			this.arcProps = Application.BaseProps.FindBaseProperties(typeof(BaseArc), 0) as CyCore.Graphics2D.Filled2DProperties;
+			if (arcProps == null) {
+				arcProps = new CyCore.Graphics2D.Filled2DProperties(typeof(CyCore.Graphics2D.BaseArc), 0, CyCore.Graphics2D.Filled2DType.Arc);
 			}
 
 			if (cursor == null) {
@@ -61,7 +61,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 					double diameter = center.GetDistanceTo(Points[1]);
 					Arc3 arc = new Arc3(center, diameter, diameter, Points[1], Points[2], normal);
 
-					BaseArc newArc = new CyCore.Graphics2D.BaseArc(this.document, viewSpecific, arc, L);
+					BaseArc newArc = new CyCore.Graphics2D.BaseArc(this.document, viewSpecific, arc, arcProps);
 
 					if (newArc.IsViewSpecific) {
 						document.InsertExclusively(newArc, startViewMap, this.undoText);
@@ -76,7 +76,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 					double radius = this.Points[0].GetDistanceTo(this.Points[1]);
 					Arc3 arc = new Arc3(this.Points[0], radius, radius, Points[1], Points[2], normal);
 
-					BaseArc newArc = new CyCore.Graphics2D.BaseArc(this.document, viewSpecific, arc, L);
+					BaseArc newArc = new CyCore.Graphics2D.BaseArc(this.document, viewSpecific, arc, arcProps);
 
 					if (newArc.IsViewSpecific) {
 						document.InsertExclusively(newArc, startViewMap, this.undoText);
@@ -112,7 +112,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 							? new Arc3(wPoint, radius1, radius2, wEnd, wStart, normal)
 							: new Arc3(wPoint, radius1, radius2, wStart, wEnd, normal);
 
-						BaseArc newArc = new CyCore.Graphics2D.BaseArc(this.document, viewSpecific, arc, L);
+						BaseArc newArc = new CyCore.Graphics2D.BaseArc(this.document, viewSpecific, arc, arcProps);
 
 						if (newArc.IsViewSpecific) {
 							document.InsertExclusively(newArc, startViewMap, this.undoText);
@@ -147,11 +147,11 @@ namespace Brivelin.PlugIns.Graphics2D {
 		public override BasePropertiesCollList Properties {
 			get {
 				BasePropertiesCollList colProps = new BasePropertiesCollList();
-				colProps.Add(L);
+				colProps.Add(arcProps);
 				return colProps;
 			}
 		}
 
-		public CyCore.Graphics2D.Filled2DProperties Props { get { return L; } }
+		public CyCore.Graphics2D.Filled2DProperties Props { get { return arcProps; } }
 	}
 }
