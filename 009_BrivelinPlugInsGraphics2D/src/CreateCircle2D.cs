@@ -23,7 +23,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 		/// Reused directly from the shared base properties for circles, so changes made through
 		/// Props affect that shared object.
 		/// </summary>
-		private CyCore.Graphics2D.Filled2DProperties L;
+		private CyCore.Graphics2D.Filled2DProperties circleProps;
 
 		#endregion
 
@@ -38,9 +38,9 @@ namespace Brivelin.PlugIns.Graphics2D {
 
 			this.restrictToWorkingPlane = false;
 			
-			this.L = Application.BaseProps.FindBaseProperties(typeof(BaseCircle), 0) as CyCore.Graphics2D.Filled2DProperties;
-			if (L == null) {
-				L = new CyCore.Graphics2D.Filled2DProperties(typeof(CyCore.Graphics2D.BaseCircle), 0, CyCore.Graphics2D.Filled2DType.Circle);
+			this.circleProps = Application.BaseProps.FindBaseProperties(typeof(BaseCircle), 0) as CyCore.Graphics2D.Filled2DProperties;
+			if (circleProps == null) {
+				circleProps = new CyCore.Graphics2D.Filled2DProperties(typeof(CyCore.Graphics2D.BaseCircle), 0, CyCore.Graphics2D.Filled2DType.Circle);
 			}
 
 			if (cursor == null) {
@@ -78,7 +78,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 
 						Circle3 circle = new Circle3(this.Points[0], radius, wpMatrix.ZAxis);
 
-						BaseCircle newObj = new BaseCircle(document, viewSpecific, circle, L);
+						BaseCircle newObj = new BaseCircle(document, viewSpecific, circle, circleProps);
 
 						if (newObj.IsViewSpecific) {
 							document.InsertExclusively(newObj, startViewMap, this.undoText);
@@ -98,7 +98,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 
 						Circle3 circle = new Circle3(center, radius, wpMatrix.ZAxis);
 
-						BaseCircle newObj = new BaseCircle(document, viewSpecific, circle, L);
+						BaseCircle newObj = new BaseCircle(document, viewSpecific, circle, circleProps);
 
 						if (newObj.IsViewSpecific) {
 							document.InsertExclusively(newObj, startViewMap, this.undoText);
@@ -126,7 +126,7 @@ namespace Brivelin.PlugIns.Graphics2D {
 
 							Circle3 circle = new Circle3(vm2.ViewManCtoWC(new Vector3(center)), radius, wpMatrix.ZAxis);
 
-							BaseCircle newObj = new BaseCircle(document, viewSpecific, circle, L);
+							BaseCircle newObj = new BaseCircle(document, viewSpecific, circle, circleProps);
 
 							if (newObj.IsViewSpecific) {
 								document.InsertExclusively(newObj, startViewMap, this.undoText);
@@ -165,12 +165,12 @@ namespace Brivelin.PlugIns.Graphics2D {
 		public override BasePropertiesCollList Properties {
 			get {
 				BasePropertiesCollList colProps = new BasePropertiesCollList();
-				int pos1 = colProps.Add(L);
+				int pos1 = colProps.Add(circleProps);
 				return colProps;
 			}
 		}
 
-		public Brivelin.CyCore.Graphics2D.Filled2DProperties Props { get { return L; } }
+		public Brivelin.CyCore.Graphics2D.Filled2DProperties Props { get { return circleProps; } }
 	}
 	//////////////////////////////////////////////////////////////////////
 }
