@@ -12,16 +12,16 @@ namespace Brivelin.PlugIns.Graphics2D
 	/// </summary>
 	public class LineTool : ToolTwoPoints
 	{
-		private Line2DProperties L;
+		private Line2DProperties lineProps;
 
 		public LineTool(Document doc, BFoil foil, string undoText, Cursor cursor, ExclusiveMode exclusiveMode)
 			: base(doc, foil, undoText, cursor, exclusiveMode)
 		{
 			this.restrictToWorkingPlane = false;
-			L = CyCore.Application.BaseProps.FindBaseProperties(typeof(BaseLine), 0) as Line2DProperties;
-			if (L == null)
+			lineProps = CyCore.Application.BaseProps.FindBaseProperties(typeof(BaseLine), 0) as Line2DProperties;
+			if (lineProps == null)
 			{
-				L = new Line2DProperties(typeof(BaseLine), 0);
+				lineProps = new Line2DProperties(typeof(BaseLine), 0);
 			}
 			if (cursor == null)
 			{
@@ -60,7 +60,7 @@ namespace Brivelin.PlugIns.Graphics2D
 				viewSpecific = vm2.PrefersViewSpecific;
 			}
 
-			BaseLine newLine = new BaseLine(this.document, viewSpecific, StartPoint, CurrentPoint, L);
+			BaseLine newLine = new BaseLine(this.document, viewSpecific, StartPoint, CurrentPoint, lineProps);
 			if (newLine.IsViewSpecific)
 			{
 				document.InsertExclusively(newLine, startViewMap, this.undoText);
@@ -76,7 +76,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			get
 			{
 				BasePropertiesCollList colProps = new BasePropertiesCollList();
-				colProps.Add(L);
+				colProps.Add(lineProps);
 				return colProps;
 			}
 		}
