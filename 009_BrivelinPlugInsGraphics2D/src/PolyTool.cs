@@ -13,16 +13,16 @@ namespace Brivelin.PlugIns.Graphics2D
 	/// </summary>
 	public class PolyTool : ToolPolygon
 	{
-		private Filled2DProperties L;
+		private Filled2DProperties polyProps;
 
 		public PolyTool(Document doc, BFoil foil, string undoText, ToolPolygon.PolyType polyType)
 			: base(doc, foil, undoText, null, ExclusiveMode.Exclusive, polyType)
 		{
 			this.restrictToWorkingPlane = false;
-			L = CyCore.Application.BaseProps.FindBaseProperties(typeof(BasePoly), 0) as Filled2DProperties;
-			if (L == null)
+			polyProps = CyCore.Application.BaseProps.FindBaseProperties(typeof(BasePoly), 0) as Filled2DProperties;
+			if (polyProps == null)
 			{
-				L = new Filled2DProperties(typeof(BasePoly), 0, Filled2DType.Poly);
+				polyProps = new Filled2DProperties(typeof(BasePoly), 0, Filled2DType.Poly);
 			}
 			CreateDefaultCursor(false);
 		}
@@ -75,7 +75,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			this.UpdateAllViews(ViewUpdateReason.ClearCursor);
 			ViewMan2D vm2 = startViewMap.ViewMan as ViewMan2D;
 			bool viewSpecific = vm2 != null && vm2.PrefersViewSpecific;
-			BasePoly newObj = new BasePoly(document, viewSpecific, poly, L);
+			BasePoly newObj = new BasePoly(document, viewSpecific, poly, polyProps);
 			if (newObj.IsViewSpecific)
 			{
 				document.InsertExclusively(newObj, startViewMap, this.undoText);
@@ -91,7 +91,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			get
 			{
 				BasePropertiesCollList colProps = new BasePropertiesCollList();
-				colProps.Add(L);
+				colProps.Add(polyProps);
 				return colProps;
 			}
 		}
