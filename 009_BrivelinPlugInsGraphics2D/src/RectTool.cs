@@ -13,16 +13,16 @@ namespace Brivelin.PlugIns.Graphics2D
 	/// </summary>
 	public class RectTool : ToolRectangle
 	{
-		private Filled2DProperties L;
+		private Filled2DProperties rectProps;
 
 		public RectTool(Document doc, BFoil foil, string undoText, int nPoints, ToolRectangle.RectType rectType)
 			: base(doc, foil, undoText, null, ExclusiveMode.Exclusive, nPoints, rectType)
 		{
 			this.restrictToWorkingPlane = false;
-			L = CyCore.Application.BaseProps.FindBaseProperties(typeof(BaseRect), 0) as Filled2DProperties;
-			if (L == null)
+			rectProps = CyCore.Application.BaseProps.FindBaseProperties(typeof(BaseRect), 0) as Filled2DProperties;
+			if (rectProps == null)
 			{
-				L = new Filled2DProperties(typeof(BaseRect), 0, Filled2DType.Rect);
+				rectProps = new Filled2DProperties(typeof(BaseRect), 0, Filled2DType.Rect);
 			}
 			CreateDefaultCursor(false);
 		}
@@ -87,7 +87,7 @@ namespace Brivelin.PlugIns.Graphics2D
 				}
 				return null;
 			}
-			return new BaseRect(document, viewSpecific, p1, p2, p3, p4, L);
+			return new BaseRect(document, viewSpecific, p1, p2, p3, p4, rectProps);
 		}
 
 		public override BasePropertiesCollList Properties
@@ -95,7 +95,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			get
 			{
 				BasePropertiesCollList colProps = new BasePropertiesCollList();
-				colProps.Add(L);
+				colProps.Add(rectProps);
 				return colProps;
 			}
 		}
