@@ -34,7 +34,7 @@ namespace DortaRo.Elements.BarTools
     public class BarToolBase : CadTool3dUniversal
     {
         private double mPlumbOffset = 0.01;
-        private Vector3 ep;
+        private Vector3 mPlumbDirection;
 
         /// <summary>
         /// These placement settings are static, so alignment, height and rotation chosen in one bar
@@ -89,7 +89,7 @@ namespace DortaRo.Elements.BarTools
         }
 
         /// <summary>
-        /// Computes ep, the in-plane direction used to push the first point off the reference edge.
+        /// Computes mPlumbDirection, the in-plane direction used to push the first point off the reference edge.
         /// If anything throws, the edge is dropped and input goes back to click step 1 so the edge
         /// is picked again.
         /// </summary>
@@ -104,7 +104,7 @@ namespace DortaRo.Elements.BarTools
                 // The edge direction is taken in plane coordinates, so z is ignored and the result
                 // lies in the plane before it is mapped back to world space.
                 Vector3 pd = Vector3.Normalize(new Vector3(-nrm.y, nrm.x, 0));
-                ep = (ReferenceplaneMatrix.MultNormalNotNormalize(pd));
+                mPlumbDirection = (ReferenceplaneMatrix.MultNormalNotNormalize(pd));
             }
             catch {
                 refEdge = null;
@@ -130,10 +130,10 @@ namespace DortaRo.Elements.BarTools
                         if (p1 != null)
                         {
                             // A target closer to the edge than mPlumbOffset (0.01) is pushed out
-                            // along ep by that amount, so P1 and P3 never coincide and the
+                            // along mPlumbDirection by that amount, so P1 and P3 never coincide and the
                             // direction from P1 to P3 is always defined.
                             if (p1.GetDistanceTo(targetPoint) < mPlumbOffset)
-                                targetPoint.CopyValuesFrom(p1 + ep * mPlumbOffset);
+                                targetPoint.CopyValuesFrom(p1 + mPlumbDirection * mPlumbOffset);
                             P1 = new Vector3(p1);
                             P3 = new Vector3(targetPoint);
                         }
