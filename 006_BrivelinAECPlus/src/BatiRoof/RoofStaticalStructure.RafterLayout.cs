@@ -214,7 +214,7 @@ namespace Brivelin.AECPlus.BatiRoof
 
         internal RayXYZArray ComputeRoofRafter(BaseRoofCrease crease, BaseObjectCollList elements)
         {
-            return this.ComputeRoofRafter(crease, elements, (BaseObjectCollList)null, (BaseObjectCollList)null, (RayXYZArray)null);
+            return this.ComputeRoofRafter(crease, elements, null, null, null);
         }
 
         private BaseBeamArea CreateBeamArea(RayXYZArray rays, BaseRoofCrease crease, GarmeZoSurface surface)
@@ -467,7 +467,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 roofStaticalStructure = new RoofStaticalStructure(((AECElement)des).FindParent(typeof(AECRoofElement)) as AECRoofElement);
                 // Only the single target surface is used for clipping, and there is no exclusion
                 // list. cutRafters decides whether edges are assigned.
-                cutRays = roofStaticalStructure.ClipRafterRays(targetCrease, projectedRays, (RayXYZArray)null, surfaceList, cutRafters);
+                cutRays = roofStaticalStructure.ClipRafterRays(targetCrease, projectedRays, null, surfaceList, cutRafters);
                 if (cutRays != null)
                 {
                     // The cut geometry is built at local height. The level offset is added both as
