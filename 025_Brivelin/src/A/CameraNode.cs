@@ -11,7 +11,7 @@ namespace A
 	/// Base class of scene-nodes containing or repesenting a camera.
 	/// </summary>
 	internal class CameraNode :
-		NY, ICameraNode
+		SceneNode, ICameraNode
     {
 		/// <summary>
 		/// The default is about 45 degrees expressed in radians.

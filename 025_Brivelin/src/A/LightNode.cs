@@ -10,7 +10,7 @@ namespace A
 	/// <summary>
 	/// Base class for light specific scene nodes.
 	/// </summary>
-	internal class LightNode : NY, ILightNode
+	internal class LightNode : SceneNode, ILightNode
     {
 		/// <summary>
 		/// Stored flag only; the Enabled getter also folds in visibility.

@@ -26,11 +26,11 @@ namespace A
 
 
     /// <summary>
-    /// Returns a new NY bound to this factory, so the node can report which factory made it.
+    /// Returns a new SceneNode bound to this factory, so the node can report which factory made it.
     /// </summary>
     public virtual ISceneNode CreateNode()
     {
-      return (ISceneNode)(new NY( this ));
+      return (ISceneNode)(new SceneNode( this ));
     }
   }
 }

@@ -9,7 +9,7 @@ namespace A
 {
   // scene node reference
   internal class SceneNodeReference :
-    NY,
+    SceneNode,
     ISceneNodeReference
   {
     private ISceneNode referencedNode = null;

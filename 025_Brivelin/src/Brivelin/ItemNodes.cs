@@ -1,7 +1,7 @@
 using Brivelin.MeltaBex.Public;
 using Brivelin.PrilaZo;
 using Brivelin.CyMath;
-using SceneNode = A.NY;
+using SceneNode = A.SceneNode;
 using GeometryNode = Brivelin.MeltaBex.SceneGraph.ExplicitGeometry;
 using SceneNodeFactory = A.SceneNodeFactory;
 

@@ -11,7 +11,7 @@ using A;
 
 namespace Brivelin.MeltaBex.SceneGraph
 {
-    internal class ExplicitGeometry : global::A.NY, IGeometryNode, IDisplayList
+    internal class ExplicitGeometry : global::A.SceneNode, IGeometryNode, IDisplayList
     {
         // local bounds
         private IBounds m_Bounds;

@@ -18,7 +18,7 @@ namespace A {
 	/// <summary>
 	/// Implements a basic ISceneNode.
 	/// </summary>
-	internal class NY : ISceneNode {
+	internal class SceneNode : ISceneNode {
 
 		//--active fields
 
@@ -129,10 +129,10 @@ namespace A {
 		//--constructors: initialize with a factory reference
 
 		/// <summary>
-		/// Creates a new NY Node.
+		/// Creates a new scene node.
 		/// </summary>
 		/// <param name="factory">The factory to create this node.</param>
-		public NY(ISceneNodeFactory factory) {
+		public SceneNode(ISceneNodeFactory factory) {
 
 			// store reference
 			this.factory = factory;
@@ -2339,7 +2339,7 @@ namespace A {
 			z = t.z;
 		}
 
-		~NY() {
+		~SceneNode() {
 			// The finalizer removes the localized name entry that the constructor added.
 			Dictionary.RemoveEntries(this.nameGUID);
 		}
