@@ -8,7 +8,7 @@ namespace A
 	/// Axis-aligned box centred on the origin; each Size property is the full edge length, so the
 	/// mesh spans plus and minus half of it on that axis.
 	/// </summary>
-	internal class BoxNode : YY
+	internal class BoxNode : GeneratedGeometryNode
 	{
 		#region Attributes
 		double sizeX = 1;
@@ -33,7 +33,7 @@ namespace A
 			{
 				sizeX = value;
 				// Called after every size change so the mesh is rebuilt from the new dimensions.
-				P(true);
+				RebuildMesh(true);
 			}
 		}
 		
@@ -46,7 +46,7 @@ namespace A
 			set
 			{
 				sizeZ = value;
-				P(true);
+				RebuildMesh(true);
 			}
 		}
 		
@@ -59,7 +59,7 @@ namespace A
 			set
 			{
 				sizeY = value;
-				P(true);
+				RebuildMesh(true);
 			}
 		}
 		#endregion Properties
@@ -77,12 +77,12 @@ namespace A
 			sizeX = ((BoxNode)sourceNode).SizeX;
 			sizeZ = ((BoxNode)sourceNode).SizeZ;
 			sizeY = ((BoxNode)sourceNode).SizeY;
-			P(true);
+			RebuildMesh(true);
 		}
 
-		protected override void L()
+		protected override void BuildMesh()
 		{
-			base.L();
+			base.BuildMesh();
 			// Example: SizeX 2 gives vertices at x = -1 and x = 1.
 			double halfX = sizeX / 2;
 			double halfZ = sizeZ / 2;

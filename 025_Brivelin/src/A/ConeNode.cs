@@ -9,7 +9,7 @@ namespace A
 	/// Cone or truncated cone along Z, centred on the origin, optionally swept through less than a
 	/// full turn.
 	/// </summary>
-	internal class ConeNode : YY
+	internal class ConeNode : GeneratedGeometryNode
 	{
 		#region Attributes
 		double bottomRadius = 0.5;
@@ -36,7 +36,7 @@ namespace A
 			set
 			{
 				bottomRadius = value;
-				P(true);
+				RebuildMesh(true);
 			}
 		}
 		
@@ -49,7 +49,7 @@ namespace A
 			set
 			{
 				topRadius = value;
-				P(true);
+				RebuildMesh(true);
 			}
 		}
 		
@@ -62,7 +62,7 @@ namespace A
 			set
 			{
 				height = value;
-				P(true);
+				RebuildMesh(true);
 			}
 		}
 		
@@ -75,7 +75,7 @@ namespace A
 			set
 			{
 				slices = value;
-				P(true);
+				RebuildMesh(true);
 			}
 		}
 		
@@ -88,7 +88,7 @@ namespace A
 			set
 			{
 				stacks = value;
-				P(true);
+				RebuildMesh(true);
 			}
 		}
 		
@@ -103,7 +103,7 @@ namespace A
 				sweepAngle = value;
 				while(sweepAngle < 0) sweepAngle += 2 * Math.PI;
 				while(sweepAngle > 2 * Math.PI) sweepAngle -= 2 * Math.PI;
-				P(true);
+				RebuildMesh(true);
 			}
 		}
 		#endregion Properties
@@ -121,12 +121,12 @@ namespace A
 			slices = ((ConeNode)sourceNode).Slices;
 			stacks = ((ConeNode)sourceNode).Stacks;
 			sweepAngle = ((ConeNode)sourceNode).SweepAngle;
-			P(true);
+			RebuildMesh(true);
 		}
 
-		protected override void L()
+		protected override void BuildMesh()
 		{
-			base.L();
+			base.BuildMesh();
 			// Example: sweep 2π with 32 slices gives steps of about 0.196 radians.
 			double angleStep = sweepAngle / slices;
 			double radiusStep = (topRadius - bottomRadius) / stacks;

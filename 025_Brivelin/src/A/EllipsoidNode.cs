@@ -11,7 +11,7 @@ namespace A
 {
   // ellipsoid segment
   internal class EllipsoidNode :
-    YY
+    GeneratedGeometryNode
   {
     private double sizeX = 1;      // size at X-axis
     private double sizeY = 1;      // size at Y-axis
@@ -40,8 +40,8 @@ namespace A
       set
       {
         sizeX = value;
-        // Every parameter setter calls P( true ) so the mesh is rebuilt from the new value.
-        P( true );
+        // Every parameter setter calls RebuildMesh( true ) so the mesh is rebuilt from the new value.
+        RebuildMesh( true );
       }
     }
 
@@ -55,7 +55,7 @@ namespace A
       set
       {
         sizeY = value;
-        P( true );
+        RebuildMesh( true );
       }
     }
 
@@ -69,7 +69,7 @@ namespace A
       set
       {
         sizeZ = value;
-        P( true );
+        RebuildMesh( true );
       }
     }
 
@@ -89,7 +89,7 @@ namespace A
           angleRange += Math.PI * 2.0;
         while( angleRange > Math.PI * 2.0 )
           angleRange -= Math.PI * 2.0;
-        P( true );
+        RebuildMesh( true );
       }
     }
 
@@ -103,7 +103,7 @@ namespace A
       set
       {
         edges = value;
-        P( true );
+        RebuildMesh( true );
       }
     }
 
@@ -119,14 +119,14 @@ namespace A
       this.sizeZ = ((EllipsoidNode)sourceNode).SizeZ;
       this.angleRange = ((EllipsoidNode)sourceNode).AngleRange;
       this.edges = ((EllipsoidNode)sourceNode).Edges;
-      // Fields are assigned directly, so P( true ) is called once after all of them are copied.
-      P( true );
+      // Fields are assigned directly, so RebuildMesh( true ) is called once after all of them are copied.
+      RebuildMesh( true );
     }
 
 
-    protected override void L()
+    protected override void BuildMesh()
     {
-      base.L();
+      base.BuildMesh();
 
       // Latitude bands cover half the circle, from -pi/2 to +pi/2; with 32 edges that is 16 bands
       // of 2*pi/32 each.

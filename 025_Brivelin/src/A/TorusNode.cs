@@ -11,7 +11,7 @@ namespace A
 {
   // torus
   internal class TorusNode :
-    YY
+    GeneratedGeometryNode
   {
     private double tubeRadius = 0.175;   // tube radius
     private double torusRadius = 0.5;    // big radius
@@ -35,7 +35,7 @@ namespace A
       set
       {
         tubeRadius = value;
-        P( true );
+        RebuildMesh( true );
       }
     }
 
@@ -49,7 +49,7 @@ namespace A
       set
       {
         torusRadius = value;
-        P( true );
+        RebuildMesh( true );
       }
     }
 
@@ -63,7 +63,7 @@ namespace A
       set
       {
         tubeEdges = value;
-        P( true );
+        RebuildMesh( true );
       }
     }
 
@@ -77,7 +77,7 @@ namespace A
       set
       {
         torusEdges = value;
-        P( true );
+        RebuildMesh( true );
       }
     }
 
@@ -92,13 +92,13 @@ namespace A
       torusRadius = ((TorusNode)sourceNode).TorusRadius;
       tubeEdges = ((TorusNode)sourceNode).TubeEdges;
       torusEdges = ((TorusNode)sourceNode).TorusEdges;
-      P( true );
+      RebuildMesh( true );
     }
 
 
-    protected override void L()
+    protected override void BuildMesh()
     {
-      base.L();
+      base.BuildMesh();
 
       // Angle steps divide a full turn; for example, 16 tube edges give a step of pi/8 per face.
       double dPhi = Math.PI * 2.0 / (double)(tubeEdges);

@@ -5,31 +5,31 @@ namespace A
 {
 	/// <summary>
 	/// Base of the generated geometry nodes (box, cone, ellipsoid, torus): a cached geometry node
-	/// whose mesh L builds from the node's own parameters; P marks it stale and rebuilds it after a
+	/// whose mesh BuildMesh builds from the node's own parameters; RebuildMesh marks it stale and rebuilds it after a
 	/// parameter changed. Vertices given from outside (for example by a loader) are ignored.
 	/// </summary>
-	internal abstract class YY : CachedGeometryNode
+	internal abstract class GeneratedGeometryNode : CachedGeometryNode
 	{
-		protected YY(ISceneNodeFactory factory) : base(factory)
+		protected GeneratedGeometryNode(ISceneNodeFactory factory) : base(factory)
 		{
 		}
 
 		/// <summary>
 		/// Overrides add their vertices and faces; the geometry is cleared before.
 		/// </summary>
-		protected virtual void L()
+		protected virtual void BuildMesh()
 		{
 		}
 
 		protected override void GenerateGeometry()
 		{
-			L();
+			BuildMesh();
 		}
 
 		/// <summary>
 		/// Rebuilds the mesh when rebuild is set.
 		/// </summary>
-		protected void P(bool rebuild)
+		protected void RebuildMesh(bool rebuild)
 		{
 			GeometryCorrect = rebuild;
 			UpdateCachedGeometry();
