@@ -5,7 +5,7 @@ namespace A
 	/// <summary>
 	/// Creator class for <see cref="SpotLight"/> nodes.
 	/// </summary>
-	internal class SpotLightCreator : XY
+	internal class SpotLightCreator : SceneNodeCreator
     {
 		/// <summary>
 		/// Internal constructor.

@@ -5,7 +5,7 @@ namespace A
 	/// <summary>
 	/// Factory that produces BoxNode instances bound to itself.
 	/// </summary>
-	internal class BoxNodeFactory : XY
+	internal class BoxNodeFactory : SceneNodeCreator
 	{
 		#region Constructors
 		public BoxNodeFactory()

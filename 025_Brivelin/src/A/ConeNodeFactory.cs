@@ -5,7 +5,7 @@ namespace A
 	/// <summary>
 	/// Factory that produces ConeNode instances bound to itself.
 	/// </summary>
-	internal class ConeNodeFactory : XY
+	internal class ConeNodeFactory : SceneNodeCreator
 	{
 		#region Constructors
 		public ConeNodeFactory()

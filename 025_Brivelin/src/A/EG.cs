@@ -5,7 +5,7 @@ namespace A
 	/// <summary>
 	/// Creator class for <see cref="LightNode"/> nodes.
 	/// </summary>
-	internal class LightNodeCreator : XY
+	internal class LightNodeCreator : SceneNodeCreator
     {
 		/// <summary>
 		/// Internal constructor.

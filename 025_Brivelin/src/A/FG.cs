@@ -5,7 +5,7 @@ namespace A
 	/// <summary>
 	/// Creator class for <see cref="DirectionalLight"/> nodes.
 	/// </summary>
-	internal class DirectionalLightCreator : XY
+	internal class DirectionalLightCreator : SceneNodeCreator
     {
 		/// <summary>
 		/// Internal constructor.

@@ -10,7 +10,7 @@ namespace A
 	/// <summary>
 	/// Creator class for <see cref="CameraNode"/> nodes.
 	/// </summary>
-	internal class CameraNodeCreator : XY
+	internal class CameraNodeCreator : SceneNodeCreator
     {
 		/// <summary>
 		/// Internal constructor.

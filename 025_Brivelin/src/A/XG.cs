@@ -5,7 +5,7 @@ namespace A
 	/// <summary>
 	/// Creator class for <see cref="AmbientLight"/> nodes.
 	/// </summary>
-	internal class AmbientLightCreator : XY
+	internal class AmbientLightCreator : SceneNodeCreator
     {
 		/// <summary>
 		/// Internal constructor.

@@ -5,7 +5,7 @@ namespace A
 	/// <summary>
 	/// Creator class for <see cref="OmniLight"/> nodes.
 	/// </summary>
-	internal class OmniLightCreator : XY
+	internal class OmniLightCreator : SceneNodeCreator
     {
 		/// <summary>
 		/// Internal constructor.

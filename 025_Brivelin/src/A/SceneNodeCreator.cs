@@ -6,7 +6,7 @@ namespace A
 	/// Base of the node creators: a scene node factory whose Name and CreateNode each creator
 	/// overrides.
 	/// </summary>
-	internal abstract class XY : SceneNodeFactory
+	internal abstract class SceneNodeCreator : SceneNodeFactory
 	{
 	}
 }
