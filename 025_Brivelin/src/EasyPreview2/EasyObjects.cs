@@ -217,7 +217,7 @@ namespace EasyPreview2
     /// <summary>
 	/// A simple face.
 	/// </summary>
-	class EasyFace : A.HO, Brivelin.MeltaBex.EasyPreview.IVisuFace
+	class EasyFace : A.EasyFaceBase, Brivelin.MeltaBex.EasyPreview.IVisuFace
 	{
         /// <summary>
 		/// Interfacce-method to get/set the material of the face.

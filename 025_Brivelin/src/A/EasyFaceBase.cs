@@ -14,17 +14,17 @@ namespace A
   /// <remarks>
   /// Polygon face drawn with its outline edges.
   /// </remarks>
-  class HO : EasyPreview2.EasyGeometry, IVisuFace
+  class EasyFaceBase : EasyPreview2.EasyGeometry, IVisuFace
   {
     /// <summary>
     /// Visualization polygon.
     /// </summary>
-    public Poly3Ex ra = new Poly3Ex();
+    public Poly3Ex Polygon = new Poly3Ex();
 
     /// <summary>
     /// Default constructor.
     /// </summary>
-    public HO()
+    public EasyFaceBase()
     {
     }
 
@@ -35,7 +35,7 @@ namespace A
     public void AddContur(Poly3 con)
     {
       // Stores a clone, so later changes to the caller's contour do not alter this face.
-      ra.AddContour((con.Clone()) as Poly3);
+      Polygon.AddContour((con.Clone()) as Poly3);
     }
 
     /// <summary>
@@ -50,10 +50,10 @@ namespace A
 
       // The stored polygon is left untouched; only a clone is transformed when mTransformation is set, so
       // repeated calls do not compound the transform.
-      Poly3Ex l = ra;
+      Poly3Ex l = Polygon;
       if(mTransformation != null)
       {
-        l = ra.Clone() as Poly3Ex;
+        l = Polygon.Clone() as Poly3Ex;
         l.Transform(mTransformation);
       }
       // Edges are built from the same transformed polygon so the outline lines up with the filled
@@ -111,5 +111,5 @@ namespace A
       }
     }
 
-  } //class HO
+  } //class EasyFaceBase
 }
