@@ -13,7 +13,7 @@ using Brivelin.Preview;
 
 namespace A
 {
-    internal class FC : DC, Brivelin.MeltaBex.Public.IRendererImage, Brivelin.MeltaBex.Public.IRenderer
+    internal class FC : RendererBase, Brivelin.MeltaBex.Public.IRendererImage, Brivelin.MeltaBex.Public.IRenderer
     {
         // Progress event
         private ProgressEventFunc progressHandler;

@@ -3,7 +3,7 @@ using Brivelin.MeltaBex.Public;
 namespace A {
   /// <summary>
   /// This is the meltabex renderer factory. It only purpose
-  /// is to create instances of the DC renderer.
+  /// is to create instances of the RendererBase renderer.
   /// </summary>
   internal class RendererFactory : IRendererFactory {
     /// <summary>
@@ -26,7 +26,7 @@ namespace A {
     /// </summary>
     /// <returns>Renderer instance that can be added to a RendererContainer.</returns>
     public IRenderer CreateRenderer() {
-      return new DC( this );
+      return new RendererBase( this );
     }
   } // RendererFactory
 } // A

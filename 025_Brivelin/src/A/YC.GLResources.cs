@@ -9,7 +9,7 @@ using Brivelin.MeltaBex.Public;
 
 namespace A
 {
-    internal partial class YC : DC
+    internal partial class YC : RendererBase
     {
         /// <summary>
         /// Runs only on every M-th call, and only when the cache has entries. An entry is dropped

@@ -5,7 +5,7 @@ namespace A
 	using System.Drawing.Imaging;
 	using Tao.OpenGl;
 	using Tao.Platform.Windows;
-	internal partial class YC : DC
+	internal partial class YC : RendererBase
 	{
 		private int ft;
 		private const int M = 25;

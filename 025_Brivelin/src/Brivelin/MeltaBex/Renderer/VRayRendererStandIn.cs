@@ -1,6 +1,6 @@
 // Stand-in (not the product's renderer): the renderer "CyRenderingVRay" that 007's ViewMap3D draws
 // its 3D view with and ray-traces through is an outside plug-in that no file holds. This plain
-// stand-in keeps the state its callers set and read (DC's view state, camera matrices, picking,
+// stand-in keeps the state its callers set and read (RendererBase's view state, camera matrices, picking,
 // zoom and pan, and the image settings below) and draws nothing: its picture is the background
 // colour.
 using System;
@@ -11,7 +11,7 @@ using Brivelin.Preview;
 
 namespace Brivelin.MeltaBex.Renderer
 {
-	internal class VRayRendererStandIn : A.DC, IRendererImage
+	internal class VRayRendererStandIn : A.RendererBase, IRendererImage
 	{
 		private Bitmap target;
 

@@ -11,7 +11,7 @@ using Brivelin.MeltaBex.Public;
 
 namespace A
 {
-    internal class DC : IRenderer
+    internal class RendererBase : IRenderer
 	{
 		private string		f_name = "";
 		private Guid			f_GUID;
@@ -50,7 +50,7 @@ namespace A
 		/// <summary>
 		/// Each renderer gets a fresh GUID and starts detached from any window.
 		/// </summary>
-		public DC( IRendererFactory theFactory )
+		public RendererBase( IRendererFactory theFactory )
 		{
 			f_GUID = Guid.NewGuid();
 			fp_Factory = theFactory;
@@ -1707,7 +1707,7 @@ namespace A
 		/// <summary>
 		/// Releases the reference count still held on the background texture.
 		/// </summary>
-		~DC()
+		~RendererBase()
 		{
 			if( fp_bkgndTex != null )
 				--fp_bkgndTex.ReferenceCount;
