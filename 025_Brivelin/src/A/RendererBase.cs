@@ -1717,7 +1717,7 @@ namespace A
         /// <summary>
         /// Returns the live view matrix instance, which prepareMatrices overwrites in place.
         /// </summary>
-        public virtual Matrix4 L()
+        public virtual Matrix4 GetViewMatrix()
         {
             return f_worldMat;
         }
@@ -1725,7 +1725,7 @@ namespace A
         /// <summary>
         /// Returns the live projection matrix instance, which prepareMatrices overwrites in place.
         /// </summary>
-        public virtual Matrix4 M()
+        public virtual Matrix4 GetProjectionMatrix()
         {
             return f_projectMat;
         }

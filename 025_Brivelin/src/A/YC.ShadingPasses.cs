@@ -146,7 +146,7 @@ namespace A
 			if (useShadows) {
 				// Shadow lookups need eye space mapped back to world space, hence the inverse of
 				// the view matrix.
-				inverseView = this.L().Inverse();
+				inverseView = this.GetViewMatrix().Inverse();
 			}
 			foreach (object item in sceneGraph.Lights) {
 				ILightNode light = (ILightNode)item;
@@ -215,13 +215,13 @@ namespace A
 						if (light.HasPosition && light.HasDirection) {
 							lightDirection = new Vector3(light.Direction);
 							lightDirection.TransformDirection(light.WorldTransform.Matrix);
-							lightDirection.TransformDirection(this.L());
+							lightDirection.TransformDirection(this.GetViewMatrix());
 							lightDirection.Normalize();
 							// Shaders expect the vector pointing toward the light, so the
 							// eye-space direction is inverted.
 							lightDirection.Invert();
 							lightPosition = light.Position.Transformed(light.WorldTransform.Matrix);
-							lightPosition.Transform(this.L());
+							lightPosition.Transform(this.GetViewMatrix());
 							// The inner cone uses the cutoff angle reduced by the exponent
 							// fraction; with a cutoff of 1.0 rad and exponent 0.2 the inner cosine
 							// is cos(0.4) and the outer cos(0.5), and the shader blends between
@@ -231,13 +231,13 @@ namespace A
 						} else if (light.HasDirection) {
 							lightDirection = new Vector3(light.Direction);
 							lightDirection.TransformDirection(light.WorldTransform.Matrix);
-							lightDirection.TransformDirection(this.L());
+							lightDirection.TransformDirection(this.GetViewMatrix());
 							lightDirection.Normalize();
 							lightDirection.Invert();
 						} else {
 							lightPosition = new Vector3(light.Position);
 							lightPosition.Transform(light.WorldTransform.Matrix);
-							lightPosition.Transform(this.L());
+							lightPosition.Transform(this.GetViewMatrix());
 						}
 						// Light colour is premultiplied by intensity; alpha is left at its
 						// default.

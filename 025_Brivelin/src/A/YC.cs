@@ -511,10 +511,10 @@ namespace A
 			Tao.OpenGl.Gl.glDepthMask(Tao.OpenGl.Gl.GL_TRUE);
 			this.H(M);
 			Tao.OpenGl.Gl.glMatrixMode(Tao.OpenGl.Gl.GL_PROJECTION);
-			this.iw = base.M().AsArray;
+			this.iw = base.GetProjectionMatrix().AsArray;
 			Tao.OpenGl.Gl.glLoadMatrixd(this.iw);
 			Tao.OpenGl.Gl.glMatrixMode(Tao.OpenGl.Gl.GL_MODELVIEW);
-			this.iw = this.L().AsArray;
+			this.iw = this.GetViewMatrix().AsArray;
 			Tao.OpenGl.Gl.glLoadMatrixd(this.iw);
 			this.BL(L);
 			// Per-frame state is reset before drawing. Mode handlers may fill il with nodes whose
@@ -699,7 +699,7 @@ namespace A
 			// node transform is current. It is popped afterwards.
 			Tao.OpenGl.Gl.glMatrixMode(Tao.OpenGl.Gl.GL_MODELVIEW);
 			Tao.OpenGl.Gl.glPushMatrix();
-			this.iw = this.L().AsArray;
+			this.iw = this.GetViewMatrix().AsArray;
 			Tao.OpenGl.Gl.glLoadMatrixd(this.iw);
 			// The 24 vertices form 12 line pairs: the bottom face, the top face, then four
 			// vertical edges.
