@@ -1766,9 +1766,9 @@ namespace Brivelin.MeltaBex.Public
 
 				_rendererFactories.Add(new A.RendererFactory());
 				// The renderers 007 asks for by name: its 3D view's (an outside plug-in, here a stand-in)
-				// and the software ray tracer A.FC for its saved view points.
+				// and the software ray tracer A.RayTracer for its saved view points.
 				_rendererFactories.Add(new Brivelin.MeltaBex.Renderer.NamedRendererFactory("CyRenderingVRay", f => new Brivelin.MeltaBex.Renderer.VRayRendererStandIn(f)));
-				_rendererFactories.Add(new Brivelin.MeltaBex.Renderer.NamedRendererFactory("RENDERER_VECTOR", f => new A.FC(f)));
+				_rendererFactories.Add(new Brivelin.MeltaBex.Renderer.NamedRendererFactory("RENDERER_VECTOR", f => new A.RayTracer(f)));
 
 				// Runs last so a failure here leaves _initialized false after the registrations
 				// above are done.

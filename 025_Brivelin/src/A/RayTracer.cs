@@ -13,7 +13,7 @@ using Brivelin.Preview;
 
 namespace A
 {
-    internal class FC : RendererBase, Brivelin.MeltaBex.Public.IRendererImage, Brivelin.MeltaBex.Public.IRenderer
+    internal class RayTracer : RendererBase, Brivelin.MeltaBex.Public.IRendererImage, Brivelin.MeltaBex.Public.IRenderer
     {
         // Progress event
         private ProgressEventFunc progressHandler;
@@ -58,7 +58,7 @@ namespace A
         private bool smoothShadows = false; // smooth shadows on/off
         private Bitmap targetImage = null; // output image
 
-        public FC(Brivelin.MeltaBex.Public.IRendererFactory factory) : base(factory) {}
+        public RayTracer(Brivelin.MeltaBex.Public.IRendererFactory factory) : base(factory) {}
 
         // JB - Override
         public override void Resize(int width, int height)
@@ -1377,7 +1377,7 @@ namespace A
         /// <summary>multi-thread support</summary>
         private class RenderWorker
         {
-            private FC renderer;
+            private RayTracer renderer;
             private Color4[] colorStack;
             private int[] occluders;
             private Ray[] rayStack;
@@ -1386,7 +1386,7 @@ namespace A
             private Ray ray = new Ray();
             private Color4 color = new Color4();
 
-            public RenderWorker(FC owner, int index) {threadIndex = index; renderer = owner;
+            public RenderWorker(RayTracer owner, int index) {threadIndex = index; renderer = owner;
                 // One colour and ray slot per recursion depth plus one extra: slot MaxDepth is
                 // used by RenderPixel as the per-sample accumulator, so it never collides with
                 // TraceRay's slots 0 to MaxDepth-1.
