@@ -8,7 +8,7 @@ using Tao.OpenGl;
 
 namespace A
 {
-	internal partial class YC: RendererBase
+	internal partial class OpenGLRenderer: RendererBase
 	{
 		/// <summary>
 		/// Multi-pass renderer: an ambient pass writes depth, then each shadowed or unshadowed

@@ -9,7 +9,7 @@ using Brivelin.MeltaBex.Public;
 
 namespace A
 {
-    internal partial class YC : RendererBase
+    internal partial class OpenGLRenderer : RendererBase
     {
         /// <summary>
         /// Runs only on every M-th call, and only when the cache has entries. An entry is dropped
@@ -25,9 +25,9 @@ namespace A
             // dictionary while enumerating it throws. The list is created lazily, so nothing is
             // allocated when nothing expires.
             List<Guid> expired = null;
-            foreach (KeyValuePair<Guid, YC.KC> pair in L)
+            foreach (KeyValuePair<Guid, OpenGLRenderer.KC> pair in L)
             {
-                YC.KC entry = pair.Value;
+                OpenGLRenderer.KC entry = pair.Value;
                 if (entry == null) continue;
                 if (WR - entry.H <= 200) continue;
                 // A negative id means that buffer was never created. Each of the four buffers is

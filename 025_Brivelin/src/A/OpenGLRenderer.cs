@@ -5,7 +5,7 @@ namespace A
 	using System.Drawing.Imaging;
 	using Tao.OpenGl;
 	using Tao.Platform.Windows;
-	internal partial class YC : RendererBase
+	internal partial class OpenGLRenderer : RendererBase
 	{
 		private int ft;
 		private const int M = 25;
@@ -26,7 +26,7 @@ namespace A
 		private double[] iw;
 		private Brivelin.CyMath.Vector3 iy;
 		private double iz;
-		private YC.CC L = new YC.CC();
+		private OpenGLRenderer.CC L = new OpenGLRenderer.CC();
 		private Brivelin.MeltaBex.Collections.DisplayListList fv = new Brivelin.MeltaBex.Collections.DisplayListList();
 		private Brivelin.MeltaBex.Collections.DisplayListList fw = new Brivelin.MeltaBex.Collections.DisplayListList();
 		private Brivelin.MeltaBex.Color4 fy = new Brivelin.MeltaBex.Color4(1d, 1d, 1d, 0d);
@@ -49,7 +49,7 @@ namespace A
 		private float[] it = new float[4], iu = new float[4], iv = new float[4];
 		private System.Collections.Generic.List<Brivelin.CyMath.Vector4> ix = new System.Collections.Generic.List<Brivelin.CyMath.Vector4>();
 		private int KR = -1;
-		public YC(Brivelin.MeltaBex.Public.IRendererFactory L) : base(L)
+		public OpenGLRenderer(Brivelin.MeltaBex.Public.IRendererFactory L) : base(L)
 		{
 			this.ib = new Brivelin.MeltaBex.Renderer.OpenGLProperties(true);
 		}
