@@ -5,38 +5,28 @@ using System.Windows.Forms;
 using DraraLio.FVM;
 using DraraLio.FVM.Topology;
 using DraraLio.Fem2DHeat.Plot;
-using KX = A.HeatCell;
-using GX = A.HeatMaterialCell;
-using CX = A.HeatInterfaceCell;
-using WX = A.HeatBlock;
-using OX = A.TridiagonalSolver;
-using NX = A.TridiagonalMatrix;
-using YX = A.HeatBCCellPair;
-using HX = A.HeatFileWriter;
-using UX = A.HeatMaterial;
-using QX = A.HeatSolver2D;
 
 
 namespace A
 {
     /// <summary>
     /// Finite-volume heat solver on a rectangular grid. Cells are addressed 1-based as (i, j) with
-    /// i along x and j along y, and stored 0-based in grid.m_Cells. Material cells are GX and boundary
-    /// cells are CX. Call the Step00x methods in order before Solve.
+    /// i along x and j along y, and stored 0-based in grid.m_Cells. Material cells are HeatMaterialCell and boundary
+    /// cells are HeatInterfaceCell. Call the Step00x methods in order before Solve.
     /// </summary>
-    internal class AX : QX, IFvmHeat2D
+    internal class AX : HeatSolver2D, IFvmHeat2D
     {
         private Grid2D grid;
 
-        private List<WX> rowSegments = new List<WX>();
-        private List<WX> columnSegments = new List<WX>();
+        private List<HeatBlock> rowSegments = new List<HeatBlock>();
+        private List<HeatBlock> columnSegments = new List<HeatBlock>();
 
-        internal List<WX> RowSegments
+        internal List<HeatBlock> RowSegments
         {
             get { return rowSegments; }
         }
 
-        internal List<WX> ColumnSegments
+        internal List<HeatBlock> ColumnSegments
         {
             get { return columnSegments; }
         }
@@ -45,7 +35,7 @@ namespace A
         /// Returns null for any index outside 1..bt by 1..bu, so neighbour lookups at the grid edge
         /// give null instead of throwing. Empty grid slots are also null.
         /// </summary>
-        internal KX GetCell(int i, int j)
+        internal HeatCell GetCell(int i, int j)
         {
             if (i < 1)
             {
@@ -70,7 +60,7 @@ namespace A
         /// Cell width is the difference of two adjacent division coordinates. Example: br = {0,
         /// 0.2, 0.5} and AL = 2 give 0.5 - 0.2 = 0.3.
         /// </summary>
-        internal double GetWidth(KX cell)
+        internal double GetWidth(HeatCell cell)
         {
             return this.grid.m_DivX[cell.I] - this.grid.m_DivX[cell.I - 1];
         }
@@ -78,7 +68,7 @@ namespace A
         /// <summary>
         /// Cell height, taken from the y division array the same way as the width.
         /// </summary>
-        internal double GetHeight(KX cell)
+        internal double GetHeight(HeatCell cell)
         {
             return this.grid.m_DivY[cell.J] - this.grid.m_DivY[cell.J - 1];
         }
@@ -90,7 +80,7 @@ namespace A
         /// </summary>
         private void ExplicitStep(double factor)
         {
-            foreach (WX row in this.rowSegments)
+            foreach (HeatBlock row in this.rowSegments)
             {
                 for (int x = row.L; x <= row.M; x++)
                 {
@@ -102,28 +92,28 @@ namespace A
                     double eastFlux = 0d;
                     double southFlux = 0d;
                     double northFlux = 0d;
-                    GX cell = this.GetCell(x, y) as GX;
-                    KX west = this.GetCell(x - 1, y);
-                    KX east = this.GetCell(x + 1, y);
-                    KX south = this.GetCell(x, y - 1);
-                    KX north = this.GetCell(x, y + 1);
-                    // Non-material cells get no update. Only GX carries the half-resistances bm
+                    HeatMaterialCell cell = this.GetCell(x, y) as HeatMaterialCell;
+                    HeatCell west = this.GetCell(x - 1, y);
+                    HeatCell east = this.GetCell(x + 1, y);
+                    HeatCell south = this.GetCell(x, y - 1);
+                    HeatCell north = this.GetCell(x, y + 1);
+                    // Non-material cells get no update. Only HeatMaterialCell carries the half-resistances bm
                     // and bn used below.
                     if (cell != null)
                     {
                         double width = this.GetWidth(cell);
                         double height = this.GetHeight(cell);
 
-                        if (west is GX)
+                        if (west is HeatMaterialCell)
                         {
                             // Two half-cell resistances in series, times face length, times
                             // temperature difference. Example: bm 0.1 and 0.3, height 0.5,
                             // difference 4 give 1/0.4 * 0.5 * 4 = 5.
-                            westFlux = 1d / (cell.bm + ((GX)west).bm) * height * (west.bi - cell.bi);
+                            westFlux = 1d / (cell.bm + ((HeatMaterialCell)west).bm) * height * (west.bi - cell.bi);
                         }
                         else if (west != null)
                         {
-                            PX bc = this.GetCellBoundary(west as CX);
+                            PX bc = this.GetCellBoundary(west as HeatInterfaceCell);
                             // MX.M uses al as a fixed face temperature with only the cell's own
                             // half resistance. MX.P imposes the flux P directly. MX.T adds a
                             // surface resistance 1/am in series for convection. Any other kind is
@@ -151,13 +141,13 @@ namespace A
                             }
                         }
 
-                        if (east is GX)
+                        if (east is HeatMaterialCell)
                         {
-                            eastFlux = 1d / (cell.bm + ((GX)east).bm) * height * (cell.bi - east.bi);
+                            eastFlux = 1d / (cell.bm + ((HeatMaterialCell)east).bm) * height * (cell.bi - east.bi);
                         }
                         else if (east != null)
                         {
-                            PX bc = this.GetCellBoundary(east as CX);
+                            PX bc = this.GetCellBoundary(east as HeatInterfaceCell);
                             if (bc.an == MX.M)
                             {
                                 eastFlux = 1d / cell.bm * height * (cell.bi - bc.al);
@@ -176,13 +166,13 @@ namespace A
                             }
                         }
 
-                        if (south is GX)
+                        if (south is HeatMaterialCell)
                         {
-                            southFlux = 1d / (cell.bn + ((GX)south).bn) * width * (south.bi - cell.bi);
+                            southFlux = 1d / (cell.bn + ((HeatMaterialCell)south).bn) * width * (south.bi - cell.bi);
                         }
                         else if (south != null)
                         {
-                            PX bc = this.GetCellBoundary(south as CX);
+                            PX bc = this.GetCellBoundary(south as HeatInterfaceCell);
                             if (bc.an == MX.M)
                             {
                                 southFlux = 1d / cell.bn * width * (bc.al - cell.bi);
@@ -201,13 +191,13 @@ namespace A
                             }
                         }
 
-                        if (north is GX)
+                        if (north is HeatMaterialCell)
                         {
-                            northFlux = 1d / (cell.bn + ((GX)north).bn) * width * (cell.bi - north.bi);
+                            northFlux = 1d / (cell.bn + ((HeatMaterialCell)north).bn) * width * (cell.bi - north.bi);
                         }
                         else if (north != null)
                         {
-                            PX bc = this.GetCellBoundary(north as CX);
+                            PX bc = this.GetCellBoundary(north as HeatInterfaceCell);
                             if (bc.an == MX.M)
                             {
                                 northFlux = 1d / cell.bn * width * (cell.bi - bc.al);
@@ -245,11 +235,11 @@ namespace A
             for (int step = 0; step < 1; step++)
             {
                 this.ExplicitStep(1d);
-                foreach (WX row in this.rowSegments)
+                foreach (HeatBlock row in this.rowSegments)
                 {
                     for (int x = row.L; x <= row.M; x++)
                     {
-                        GX cell = this.GetCell(x, row.P) as GX;
+                        HeatMaterialCell cell = this.GetCell(x, row.P) as HeatMaterialCell;
                         if (cell != null)
                         {
                             cell.bi = cell.bj;
@@ -272,11 +262,11 @@ namespace A
             {
                 double factor = 1d;
                 this.ExplicitStep(factor);
-                foreach (WX row in this.rowSegments)
+                foreach (HeatBlock row in this.rowSegments)
                 {
                     for (int x = row.L; x <= row.M; x++)
                     {
-                        GX cell = this.GetCell(x, row.P) as GX;
+                        HeatMaterialCell cell = this.GetCell(x, row.P) as HeatMaterialCell;
                         if (cell != null)
                         {
                             cell.bi = cell.bj;
@@ -288,20 +278,20 @@ namespace A
         }
 
         /// <summary>
-        /// ADI-style iteration through the OX solver: a row sweep, then a column sweep. It stops
+        /// ADI-style iteration through the TridiagonalSolver solver: a row sweep, then a column sweep. It stops
         /// when the largest per-iteration change falls below tolerance or after maxIterations.
         /// </summary>
         internal bool SolveAdiWithSolver(double timeStep)
         {
             if (this.rowSegments.Count < 4)
             {
-                foreach (WX row in this.rowSegments)
+                foreach (HeatBlock row in this.rowSegments)
                 {
                     this.BuildRowSystem(0d, row);
                 }
-                foreach (WX row in this.rowSegments)
+                foreach (HeatBlock row in this.rowSegments)
                 {
-                    OX solver = new OX(this.grid.Ni);
+                    TridiagonalSolver solver = new TridiagonalSolver(this.grid.Ni);
                     int count = row.M - row.L + 1;
                     if (count >= 3)
                     {
@@ -320,7 +310,7 @@ namespace A
             int iteration = 1;
 
             // bj is seeded from bi before iterating.
-            foreach (WX row in this.rowSegments)
+            foreach (HeatBlock row in this.rowSegments)
             {
                 for (int x = row.L; x <= row.M; x++)
                 {
@@ -332,8 +322,8 @@ namespace A
             while (maxDelta > tolerance && iteration < maxIterations)
             {
                 iteration++;
-                OX solver = new OX(this.grid.Ni);
-                foreach (WX row in this.rowSegments)
+                TridiagonalSolver solver = new TridiagonalSolver(this.grid.Ni);
+                foreach (HeatBlock row in this.rowSegments)
                 {
                     int count = row.M - row.L + 1;
                     if (count >= 3)
@@ -348,8 +338,8 @@ namespace A
                 }
 
                 // A fresh solver sized by Nj for the column sweep. Rows are sized by Ni.
-                solver = new OX(this.grid.Nj);
-                foreach (WX column in this.columnSegments)
+                solver = new TridiagonalSolver(this.grid.Nj);
+                foreach (HeatBlock column in this.columnSegments)
                 {
                     int count = column.M - column.L + 1;
                     if (count >= 3)
@@ -367,22 +357,22 @@ namespace A
                 // Convergence measure: the largest absolute change of bk against the previous bi
                 // over all cells in row segments.
                 maxDelta = 0d;
-                foreach (WX row in this.rowSegments)
+                foreach (HeatBlock row in this.rowSegments)
                 {
                     for (int x = row.L; x <= row.M; x++)
                     {
-                        KX cell = this.GetCell(x, row.P);
+                        HeatCell cell = this.GetCell(x, row.P);
                         maxDelta = Math.Max(maxDelta, Math.Abs(cell.bk - cell.bi));
                     }
                 }
 
                 // bi takes the new values only after maxDelta is measured, since the measurement
                 // needs the old bi.
-                foreach (WX row in this.rowSegments)
+                foreach (HeatBlock row in this.rowSegments)
                 {
                     for (int x = row.L; x <= row.M; x++)
                     {
-                        KX cell = this.GetCell(x, row.P);
+                        HeatCell cell = this.GetCell(x, row.P);
                         cell.bi = cell.bk;
                     }
                 }
@@ -391,7 +381,7 @@ namespace A
         }
 
         /// <summary>
-        /// ADI iteration with the in-place tridiagonal routine NX.L. Each iteration solves every
+        /// ADI iteration with the in-place tridiagonal routine TridiagonalMatrix.L. Each iteration solves every
         /// row, commits the result to bi, then solves every column. Segments shorter than three
         /// cells, or with no material cell, are skipped.
         /// </summary>
@@ -399,13 +389,13 @@ namespace A
         {
             if (this.rowSegments.Count < 4)
             {
-                foreach (WX row in this.rowSegments)
+                foreach (HeatBlock row in this.rowSegments)
                 {
                     this.BuildRowSystem(0d, row);
                 }
-                foreach (WX row in this.rowSegments)
+                foreach (HeatBlock row in this.rowSegments)
                 {
-                    OX solver = new OX(this.grid.Ni);
+                    TridiagonalSolver solver = new TridiagonalSolver(this.grid.Ni);
                     int count = row.M - row.L + 1;
                     if (count >= 3)
                     {
@@ -438,7 +428,7 @@ namespace A
             double[] resultX = new double[size];
             double[] resultY = new double[size];
 
-            foreach (WX row in this.rowSegments)
+            foreach (HeatBlock row in this.rowSegments)
             {
                 for (int x = row.L; x <= row.M; x++)
                 {
@@ -452,14 +442,14 @@ namespace A
                 int count = 0;
                 iteration++;
 
-                foreach (WX row in this.rowSegments)
+                foreach (HeatBlock row in this.rowSegments)
                 {
                     // The x sweep uses lower and upper as the off-diagonals. The y sweep below
                     // uses south and north, which FillLineCoefficients fills from the vertical
                     // neighbours.
                     if (this.FillLineCoefficients('x', row, timeStep, diagonal, lower, upper, south, north, rhsX, out count))
                     {
-                        NX.SolveThomas(count, lower, diagonal, upper, rhsX, resultX);
+                        TridiagonalMatrix.SolveThomas(count, lower, diagonal, upper, rhsX, resultX);
                         for (int x = row.L, k = 0; x <= row.M; x++, k++)
                         {
                             this.GetCell(x, row.P).bj = resultX[k];
@@ -469,20 +459,20 @@ namespace A
 
                 // Row results are committed to bi before the column sweep, so the column
                 // equations' right-hand side uses the row-updated field.
-                foreach (WX row in this.rowSegments)
+                foreach (HeatBlock row in this.rowSegments)
                 {
                     for (int x = row.L; x <= row.M; x++)
                     {
-                        KX cell = this.GetCell(x, row.P);
+                        HeatCell cell = this.GetCell(x, row.P);
                         cell.bi = cell.bj;
                     }
                 }
 
-                foreach (WX column in this.columnSegments)
+                foreach (HeatBlock column in this.columnSegments)
                 {
                     if (this.FillLineCoefficients('y', column, timeStep, diagonal, lower, upper, south, north, rhsY, out count))
                     {
-                        NX.SolveThomas(count, south, diagonal, north, rhsY, resultY);
+                        TridiagonalMatrix.SolveThomas(count, south, diagonal, north, rhsY, resultY);
                         for (int y = column.L, k = 0; y <= column.M; y++, k++)
                         {
                             this.GetCell(column.P, y).bj = resultY[k];
@@ -493,21 +483,21 @@ namespace A
                 // Change is measured across one full row-plus-column iteration, comparing bk with
                 // the new bj.
                 maxDelta = 0d;
-                foreach (WX row in this.rowSegments)
+                foreach (HeatBlock row in this.rowSegments)
                 {
                     for (int x = row.L; x <= row.M; x++)
                     {
-                        KX cell = this.GetCell(x, row.P);
+                        HeatCell cell = this.GetCell(x, row.P);
                         maxDelta = Math.Max(maxDelta, Math.Abs(cell.bk - cell.bj));
                     }
                 }
 
                 // Commits the iteration and refreshes bk as the next reference.
-                foreach (WX row in this.rowSegments)
+                foreach (HeatBlock row in this.rowSegments)
                 {
                     for (int x = row.L; x <= row.M; x++)
                     {
-                        KX cell = this.GetCell(x, row.P);
+                        HeatCell cell = this.GetCell(x, row.P);
                         cell.bi = cell.bj;
                         cell.bk = cell.bj;
                     }
@@ -521,30 +511,30 @@ namespace A
         /// solves it. The result is not copied back to any cell. Rows of fewer than three cells are
         /// skipped.
         /// </summary>
-        private void BuildRowSystem(double timeStep, WX row)
+        private void BuildRowSystem(double timeStep, HeatBlock row)
         {
             int count = row.M - row.L + 1;
             if (count < 3)
             {
                 return;
             }
-            using (OX solver = new OX(count))
+            using (TridiagonalSolver solver = new TridiagonalSolver(count))
             {
                 int x = row.L;
                 int k = 0;
                 while (x <= row.M)
                 {
                     int y = row.P;
-                    KX cell = this.GetCell(x, y);
-                    KX west = this.GetCell(x - 1, y);
-                    KX east = this.GetCell(x + 1, y);
+                    HeatCell cell = this.GetCell(x, y);
+                    HeatCell west = this.GetCell(x - 1, y);
+                    HeatCell east = this.GetCell(x + 1, y);
                     double width = this.GetWidth(cell);
                     double height = this.GetHeight(cell);
                     double diag = 0d;
                     // Interior material cell: the diagonal is minus the sum of both face
                     // conductances, plus a transient term bl·w·h/Δt when Δt is not near zero. This
                     // assumes both x neighbours exist. A null neighbour throws at .bm.
-                    if (cell is GX)
+                    if (cell is HeatMaterialCell)
                     {
                         double westResistance = cell.bm + west.bm;
                         double eastResistance = cell.bm + east.bm;
@@ -555,9 +545,9 @@ namespace A
                             diag -= cell.bl * width * height / timeStep;
                         }
                     }
-                    else if (cell is CX)
+                    else if (cell is HeatInterfaceCell)
                     {
-                        PX bc = this.GetCellBoundary(cell as CX);
+                        PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                         // Fixed-temperature boundary row: diagonal -1 with right-hand side -al, so
                         // the equation reduces to T = al.
                         if (bc.an == MX.M)
@@ -572,11 +562,11 @@ namespace A
                             {
                                 diag -= bc.am * height;
                             }
-                            if (east is GX)
+                            if (east is HeatMaterialCell)
                             {
                                 diag -= 1d / east.bm * height;
                             }
-                            else if (west is GX)
+                            else if (west is HeatMaterialCell)
                             {
                                 diag -= 1d / west.bm * height;
                             }
@@ -589,13 +579,13 @@ namespace A
                     if (k < count - 1)
                     {
                         double up = 0d;
-                        if (cell is CX)
+                        if (cell is HeatInterfaceCell)
                         {
-                            if (this.GetCellBoundary(cell as CX).an == MX.M)
+                            if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
                             {
                                 up = 0d;
                             }
-                            else if (east is GX)
+                            else if (east is HeatMaterialCell)
                             {
                                 up = 1d / east.bm * height;
                             }
@@ -610,13 +600,13 @@ namespace A
                     if (k > 0)
                     {
                         double low = 0d;
-                        if (cell is CX)
+                        if (cell is HeatInterfaceCell)
                         {
-                            if (this.GetCellBoundary(cell as CX).an == MX.M)
+                            if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
                             {
                                 low = 0d;
                             }
-                            else if (west is GX)
+                            else if (west is HeatMaterialCell)
                             {
                                 low += 1d / west.bm * height;
                             }
@@ -631,9 +621,9 @@ namespace A
                     // Boundary right-hand side is -al·am·h for convection, or -al when am is near
                     // zero, which covers the fixed-temperature case.
                     double rhs = 0d;
-                    if (cell is CX)
+                    if (cell is HeatInterfaceCell)
                     {
-                        PX bc = this.GetCellBoundary(cell as CX);
+                        PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                         if (bc.am > 1e-08)
                         {
                             rhs -= bc.al * bc.am * height;
@@ -660,7 +650,7 @@ namespace A
         /// caller's arrays. Entries beyond count are left as they were. Returns false when the line
         /// is under three cells or holds no material cell, so boundary-only lines are never solved.
         /// </summary>
-        private bool FillLineCoefficients(char direction, WX line, double timeStep, double[] diagonal, double[] lower, double[] upper, double[] south, double[] north, double[] rhs, out int count)
+        private bool FillLineCoefficients(char direction, HeatBlock line, double timeStep, double[] diagonal, double[] lower, double[] upper, double[] south, double[] north, double[] rhs, out int count)
         {
             int materialCells = 0;
             count = line.M - line.L + 1;
@@ -673,7 +663,7 @@ namespace A
             while (position <= line.M)
             {
                 int fixedIndex = line.P;
-                KX cell, prev, next, below, above;
+                HeatCell cell, prev, next, below, above;
                 if (direction == 'x')
                 {
                     cell = this.GetCell(position, fixedIndex);
@@ -701,7 +691,7 @@ namespace A
                 double diag = 0d;
                 double acrossFlow = 0d;
                 double boundaryFace = 0d;
-                if (cell is GX)
+                if (cell is HeatMaterialCell)
                 {
                     // The x direction uses bm with height as the face length, and y uses bn with
                     // width.
@@ -722,7 +712,7 @@ namespace A
                     // The couplings across the line (y neighbours of an x line, x neighbours of a
                     // y line) enter at their current temperatures, so each sweep balances the
                     // whole flow of the cell.
-                    foreach (KX side in direction == 'x' ? new KX[] { below, above } : new KX[] { prev, next })
+                    foreach (HeatCell side in direction == 'x' ? new HeatCell[] { below, above } : new HeatCell[] { prev, next })
                     {
                         if (side != null)
                         {
@@ -733,9 +723,9 @@ namespace A
                     }
                     materialCells++;
                 }
-                else if (cell is CX)
+                else if (cell is HeatInterfaceCell)
                 {
-                    PX bc = this.GetCellBoundary(cell as CX);
+                    PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                     if (bc.an == MX.M)
                     {
                         diag = -1d;
@@ -746,19 +736,19 @@ namespace A
                         // line runs along its column) when it has one there, else across it at the
                         // neighbour's current temperature; the surface conductance acts over the
                         // same face. A cell with no material neighbour keeps its temperature.
-                        KX lineNext = direction == 'x' ? next : above;
-                        KX linePrev = direction == 'x' ? prev : below;
-                        KX acrossNext = direction == 'x' ? above : next;
-                        KX acrossPrev = direction == 'x' ? below : prev;
-                        if (lineNext is GX || linePrev is GX)
+                        HeatCell lineNext = direction == 'x' ? next : above;
+                        HeatCell linePrev = direction == 'x' ? prev : below;
+                        HeatCell acrossNext = direction == 'x' ? above : next;
+                        HeatCell acrossPrev = direction == 'x' ? below : prev;
+                        if (lineNext is HeatMaterialCell || linePrev is HeatMaterialCell)
                         {
-                            KX material = lineNext is GX ? lineNext : linePrev;
+                            HeatCell material = lineNext is HeatMaterialCell ? lineNext : linePrev;
                             boundaryFace = direction == 'x' ? height : width;
                             diag -= 1d / (direction == 'x' ? material.bm : material.bn) * boundaryFace;
                         }
-                        else if (acrossNext is GX || acrossPrev is GX)
+                        else if (acrossNext is HeatMaterialCell || acrossPrev is HeatMaterialCell)
                         {
-                            KX material = acrossNext is GX ? acrossNext : acrossPrev;
+                            HeatCell material = acrossNext is HeatMaterialCell ? acrossNext : acrossPrev;
                             boundaryFace = direction == 'x' ? width : height;
                             double across = 1d / (direction == 'x' ? material.bn : material.bm) * boundaryFace;
                             diag -= across;
@@ -782,13 +772,13 @@ namespace A
                 if (k < count - 1)
                 {
                     double up = 0d;
-                    if (cell is CX)
+                    if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
                         {
                             up = 0d;
                         }
-                        else if (next is GX)
+                        else if (next is HeatMaterialCell)
                         {
                             up = 1d / next.bm * height;
                         }
@@ -807,13 +797,13 @@ namespace A
                 if (k > 0)
                 {
                     double low = 0d;
-                    if (cell is CX)
+                    if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
                         {
                             low = 0d;
                         }
-                        else if (prev is GX)
+                        else if (prev is HeatMaterialCell)
                         {
                             low += 1d / prev.bm * height;
                         }
@@ -830,17 +820,17 @@ namespace A
                 }
 
                 // Vertical couplings are stored in north and south for the y sweep. For x lines
-                // they are filled but not passed to NX.L.
+                // they are filled but not passed to TridiagonalMatrix.L.
                 if (k < count - 1)
                 {
                     double toNorth = 0d;
-                    if (cell is CX)
+                    if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
                         {
                             toNorth = 0d;
                         }
-                        else if (above is GX)
+                        else if (above is HeatMaterialCell)
                         {
                             toNorth = 1d / above.bn * width;
                         }
@@ -859,13 +849,13 @@ namespace A
                 if (k > 0)
                 {
                     double toSouth = 0d;
-                    if (cell is CX)
+                    if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
                         {
                             toSouth = 0d;
                         }
-                        else if (below is GX)
+                        else if (below is HeatMaterialCell)
                         {
                             toSouth += 1d / below.bn * width;
                         }
@@ -882,9 +872,9 @@ namespace A
                 }
 
                 double right = 0d;
-                if (cell is CX)
+                if (cell is HeatInterfaceCell)
                 {
-                    PX bc = this.GetCellBoundary(cell as CX);
+                    PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                     if (bc.am > 1e-08)
                     {
                         right -= bc.al * bc.am * boundaryFace;
@@ -912,7 +902,7 @@ namespace A
         /// arrays must be zeroed beforehand or values add up across calls. rhs is assigned
         /// directly.
         /// </summary>
-        private void FillRowCoefficients(WX row, double timeStep, double[] lower, double[] diagonal, double[] upper, double[] rhs)
+        private void FillRowCoefficients(HeatBlock row, double timeStep, double[] lower, double[] diagonal, double[] upper, double[] rhs)
         {
             int count = row.M - row.L + 1;
             int x = row.L;
@@ -920,13 +910,13 @@ namespace A
             while (x <= row.M)
             {
                 int y = row.P;
-                KX cell = this.GetCell(x, y);
-                KX west = this.GetCell(x - 1, y);
-                KX east = this.GetCell(x + 1, y);
+                HeatCell cell = this.GetCell(x, y);
+                HeatCell west = this.GetCell(x - 1, y);
+                HeatCell east = this.GetCell(x + 1, y);
                 double width = this.GetWidth(cell);
                 double height = this.GetHeight(cell);
                 double diag = 0d;
-                if (cell is GX)
+                if (cell is HeatMaterialCell)
                 {
                     double westResistance = cell.bm + west.bm;
                     double eastResistance = cell.bm + east.bm;
@@ -937,9 +927,9 @@ namespace A
                         diag -= cell.bl * width * height / timeStep;
                     }
                 }
-                else if (cell is CX)
+                else if (cell is HeatInterfaceCell)
                 {
-                    PX bc = this.GetCellBoundary(cell as CX);
+                    PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                     if (bc.an == MX.M)
                     {
                         diag = -1d;
@@ -950,11 +940,11 @@ namespace A
                         {
                             diag -= bc.am * height;
                         }
-                        if (east is GX)
+                        if (east is HeatMaterialCell)
                         {
                             diag -= 1d / east.bm * height;
                         }
-                        else if (west is GX)
+                        else if (west is HeatMaterialCell)
                         {
                             diag -= 1d / west.bm * height;
                         }
@@ -965,13 +955,13 @@ namespace A
                 if (k < count - 1)
                 {
                     double up = 0d;
-                    if (cell is CX)
+                    if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
                         {
                             up = 0d;
                         }
-                        else if (east is GX)
+                        else if (east is HeatMaterialCell)
                         {
                             up = 1d / east.bm * height;
                         }
@@ -986,13 +976,13 @@ namespace A
                 if (k > 0)
                 {
                     double low = 0d;
-                    if (cell is CX)
+                    if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
                         {
                             low = 0d;
                         }
-                        else if (west is GX)
+                        else if (west is HeatMaterialCell)
                         {
                             low += 1d / west.bm * height;
                         }
@@ -1005,9 +995,9 @@ namespace A
                 }
 
                 double right = 0d;
-                if (cell is CX)
+                if (cell is HeatInterfaceCell)
                 {
-                    PX bc = this.GetCellBoundary(cell as CX);
+                    PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                     if (bc.am > 1e-08)
                     {
                         right -= bc.al * bc.am * height;
@@ -1031,7 +1021,7 @@ namespace A
         /// Column counterpart of FillRowCoefficients. It uses bn, width as the face length and
         /// below/above neighbours. The same += precondition applies.
         /// </summary>
-        private void FillColumnCoefficients(WX column, double timeStep, double[] lower, double[] diagonal, double[] upper, double[] rhs)
+        private void FillColumnCoefficients(HeatBlock column, double timeStep, double[] lower, double[] diagonal, double[] upper, double[] rhs)
         {
             int count = column.M - column.L + 1;
             int y = column.L;
@@ -1039,13 +1029,13 @@ namespace A
             while (y <= column.M)
             {
                 int x = column.P;
-                KX cell = this.GetCell(x, y);
-                KX below = this.GetCell(x, y - 1);
-                KX above = this.GetCell(x, y + 1);
+                HeatCell cell = this.GetCell(x, y);
+                HeatCell below = this.GetCell(x, y - 1);
+                HeatCell above = this.GetCell(x, y + 1);
                 double width = this.GetWidth(cell);
                 double height = this.GetHeight(cell);
                 double diag = 0d;
-                if (cell is GX)
+                if (cell is HeatMaterialCell)
                 {
                     double belowResistance = cell.bn + below.bn;
                     double aboveResistance = cell.bn + above.bn;
@@ -1056,9 +1046,9 @@ namespace A
                         diag -= cell.bl * width * height / timeStep;
                     }
                 }
-                else if (cell is CX)
+                else if (cell is HeatInterfaceCell)
                 {
-                    PX bc = this.GetCellBoundary(cell as CX);
+                    PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                     if (bc.an == MX.M)
                     {
                         diag = -1d;
@@ -1069,11 +1059,11 @@ namespace A
                         {
                             diag -= bc.am * width;
                         }
-                        if (below is GX)
+                        if (below is HeatMaterialCell)
                         {
                             diag -= 1d / below.bn * width;
                         }
-                        else if (above is GX)
+                        else if (above is HeatMaterialCell)
                         {
                             diag -= 1d / above.bn * width;
                         }
@@ -1084,13 +1074,13 @@ namespace A
                 if (k < count - 1)
                 {
                     double up = 0d;
-                    if (cell is CX)
+                    if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
                         {
                             up = 0d;
                         }
-                        else if (above is GX)
+                        else if (above is HeatMaterialCell)
                         {
                             up = 1d / above.bn * width;
                         }
@@ -1105,13 +1095,13 @@ namespace A
                 if (k > 0)
                 {
                     double low = 0d;
-                    if (cell is CX)
+                    if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as CX).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
                         {
                             low = 0d;
                         }
-                        else if (below is GX)
+                        else if (below is HeatMaterialCell)
                         {
                             low += 1d / below.bn * width;
                         }
@@ -1124,9 +1114,9 @@ namespace A
                 }
 
                 double right = 0d;
-                if (cell is CX)
+                if (cell is HeatInterfaceCell)
                 {
-                    PX bc = this.GetCellBoundary(cell as CX);
+                    PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                     if (bc.am > 1e-08)
                     {
                         right -= bc.al * bc.am * width;
@@ -1159,7 +1149,7 @@ namespace A
         /// </summary>
         public int Step001_AddMaterial(IFvmMaterial mat)
         {
-            this.Materials.Add(mat as UX);
+            this.Materials.Add(mat as HeatMaterial);
             return this.Materials.Count;
         }
 
@@ -1176,7 +1166,7 @@ namespace A
         /// </summary>
         public void Step003_SetCell(int i, int j, int matID)
         {
-            this.grid.m_Cells[i - 1, j - 1] = new GX(i, j, matID);
+            this.grid.m_Cells[i - 1, j - 1] = new HeatMaterialCell(i, j, matID);
         }
 
         /// <summary>
@@ -1184,7 +1174,7 @@ namespace A
         /// </summary>
         public void Step003_SetCell(int i, int j, int matID, double startTemperature)
         {
-            GX cell = new GX(i, j, matID);
+            HeatMaterialCell cell = new HeatMaterialCell(i, j, matID);
             cell.bq = startTemperature;
             this.grid.m_Cells[i - 1, j - 1] = cell;
         }
@@ -1217,7 +1207,7 @@ namespace A
             {
                 return;
             }
-            this.grid.m_Cells[i - 1, j - 1] = new CX(i, j, boundId);
+            this.grid.m_Cells[i - 1, j - 1] = new HeatInterfaceCell(i, j, boundId);
         }
 
         /// <summary>
@@ -1241,8 +1231,8 @@ namespace A
 
         public IFvmMaterial GetMaterial(IFvmEle ele)
         {
-            // Assumes ele is a GX. A CX would throw an invalid cast.
-            return this.Materials[((GX)ele).MaterialIndex - 1];
+            // Assumes ele is a HeatMaterialCell. A HeatInterfaceCell would throw an invalid cast.
+            return this.Materials[((HeatMaterialCell)ele).MaterialIndex - 1];
         }
 
         public IFvmBoundary GetBoundary(IFvmEle ele)
@@ -1251,26 +1241,26 @@ namespace A
             {
                 return null;
             }
-            return this.PhysicalElements[((CX)ele).ElementIndex - 1];
+            return this.PhysicalElements[((HeatInterfaceCell)ele).ElementIndex - 1];
         }
 
         /// <summary>
         /// For both ends of every column and row segment, pairs the edge cell cx with its inner
         /// neighbour ix. When the end cell is not a boundary cell, the cell just outside is used,
-        /// or a new KX is created if that slot is empty. Rebuilds the segments first.
+        /// or a new HeatCell is created if that slot is empty. Rebuilds the segments first.
         /// </summary>
         public List<IFvmBCCellPair> GetBoundaryCells()
         {
             List<IFvmBCCellPair> pairs = new List<IFvmBCCellPair>();
             this.PartitioningIntoCells();
 
-            KX cx = null;
-            KX ix = null;
+            HeatCell cx = null;
+            HeatCell ix = null;
 
 
-            foreach (WX cell in this.columnSegments)
+            foreach (HeatBlock cell in this.columnSegments)
             {
-                if (this.GetCell(cell.P, cell.L) is CX)
+                if (this.GetCell(cell.P, cell.L) is HeatInterfaceCell)
                 {
                     cx = this.GetCell(cell.P, cell.L);
                     ix = this.GetCell(cell.P, cell.L + 1);
@@ -1280,13 +1270,13 @@ namespace A
                     int y = cell.L - 1;
                     int x = cell.P;
                     // Index 0 passes this check, and GetCell then returns null for it, so a fresh
-                    // KX is created at the grid edge.
+                    // HeatCell is created at the grid edge.
                     if (x < 0 || y < 0 || (x > this.grid.m_CellCountI || y > this.grid.m_CellCountJ))
                         throw new Exception(GI.L(5964) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
-                    KX outer = this.GetCell(x, y);
+                    HeatCell outer = this.GetCell(x, y);
                     ix = this.GetCell(x, cell.L);
                     if (outer == null)
-                        cx = new KX(x, y);
+                        cx = new HeatCell(x, y);
                     else
                         cx = outer;
                 }
@@ -1296,12 +1286,12 @@ namespace A
                 {
                     ix = null;
                 }
-                pairs.Add(new YX(ix, cx));
+                pairs.Add(new HeatBCCellPair(ix, cx));
             }
 
-            foreach (WX cell in this.columnSegments)
+            foreach (HeatBlock cell in this.columnSegments)
             {
-                if (this.GetCell(cell.P, cell.M) is CX)
+                if (this.GetCell(cell.P, cell.M) is HeatInterfaceCell)
                 {
                     cx = this.GetCell(cell.P, cell.M);
                     ix = this.GetCell(cell.P, cell.M - 1);
@@ -1312,10 +1302,10 @@ namespace A
                     int x = cell.P;
                     if (x < 0 || y < 0 || (x > this.grid.m_CellCountI || y > this.grid.m_CellCountJ))
                         throw new Exception(GI.L(6015) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
-                    KX outer = this.GetCell(x, y);
+                    HeatCell outer = this.GetCell(x, y);
                     ix = this.GetCell(x, cell.M);
                     if (outer == null)
-                        cx = new KX(x, y);
+                        cx = new HeatCell(x, y);
                     else
                         cx = outer;
                 }
@@ -1324,12 +1314,12 @@ namespace A
                 {
                     ix = null;
                 }
-                pairs.Add(new YX(ix, cx));
+                pairs.Add(new HeatBCCellPair(ix, cx));
             }
 
-            foreach (WX cell in this.rowSegments)
+            foreach (HeatBlock cell in this.rowSegments)
             {
-                if (this.GetCell(cell.L, cell.P) is CX)
+                if (this.GetCell(cell.L, cell.P) is HeatInterfaceCell)
                 {
                     cx = this.GetCell(cell.L, cell.P);
                     ix = this.GetCell(cell.L + 1, cell.P);
@@ -1340,10 +1330,10 @@ namespace A
                     int y = cell.P;
                     if (x < 0 || y < 0 || (x > this.grid.m_CellCountI || y > this.grid.m_CellCountJ))
                         throw new Exception(GI.L(6054) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
-                    KX outer = this.GetCell(x, y);
+                    HeatCell outer = this.GetCell(x, y);
                     ix = this.GetCell(cell.L, y);
                     if (outer == null)
-                        cx = new KX(x, y);
+                        cx = new HeatCell(x, y);
                     else
                         cx = outer;
                 }
@@ -1352,11 +1342,11 @@ namespace A
                 {
                     ix = null;
                 }
-                pairs.Add(new YX(ix, cx));
+                pairs.Add(new HeatBCCellPair(ix, cx));
             }
-            foreach (WX cell in this.rowSegments)
+            foreach (HeatBlock cell in this.rowSegments)
             {
-                if (this.GetCell(cell.M, cell.P) is CX)
+                if (this.GetCell(cell.M, cell.P) is HeatInterfaceCell)
                 {
                     cx = this.GetCell(cell.M, cell.P);
                     ix = this.GetCell(cell.M - 1, cell.P);
@@ -1367,10 +1357,10 @@ namespace A
                     int y = cell.P;
                     if (x < 0 || y < 0 || (x > this.grid.m_CellCountI || y > this.grid.m_CellCountJ))
                         throw new Exception(GI.L(6095) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
-                    KX outer = this.GetCell(x, y);
+                    HeatCell outer = this.GetCell(x, y);
                     ix = this.GetCell(cell.M, y);
                     if (outer == null)
-                        cx = new KX(x, y);
+                        cx = new HeatCell(x, y);
                     else
                         cx = outer;
                 }
@@ -1379,7 +1369,7 @@ namespace A
                 {
                     ix = null;
                 }
-                pairs.Add(new YX(ix, cx));
+                pairs.Add(new HeatBCCellPair(ix, cx));
             }
 
             return pairs;
@@ -1396,12 +1386,12 @@ namespace A
             this.columnSegments.Clear();
             for (int i = 1; i <= this.LineCount; i++)
             {
-                WX cell = new WX();
+                HeatBlock cell = new HeatBlock();
                 for (int j = 1; j <= this.GridCount; j++)
                 {
                     if (this.GetCell(j, i) != null)
                     {
-                        // A fresh WX is taken to have L below zero, which marks it as not yet
+                        // A fresh HeatBlock is taken to have L below zero, which marks it as not yet
                         // started.
                         if (cell.L < 0)
                         {
@@ -1414,7 +1404,7 @@ namespace A
                     {
                         cell.P = i;
                         this.rowSegments.Add(cell);
-                        cell = new WX();
+                        cell = new HeatBlock();
                     }
                 }
                 if (cell.L >= 0)
@@ -1426,7 +1416,7 @@ namespace A
 
             for (int j = 1; j <= this.GridCount; j++)
             {
-                WX cell = new WX();
+                HeatBlock cell = new HeatBlock();
                 for (int i = 1; i <= this.LineCount; i++)
                 {
                     if (this.GetCell(j, i) != null)
@@ -1443,7 +1433,7 @@ namespace A
                         {
                             cell.P = j;
                             this.columnSegments.Add(cell);
-                            cell = new WX();
+                            cell = new HeatBlock();
                         }
                     }
                 }
@@ -1469,7 +1459,7 @@ namespace A
             {
                 for (j = 0; j < cntY2; j++)
                 {
-                    KX node = this.grid.m_Cells[i, j];
+                    HeatCell node = this.grid.m_Cells[i, j];
                     if (node != null)
                     {
                         node.ComputeSource(this);
@@ -1481,12 +1471,12 @@ namespace A
 
         public bool WriteToFile(string name)
         {
-            HX obj = new HX(this);
+            HeatFileWriter obj = new HeatFileWriter(this);
             return obj.Write(name);
         }
 
 
-        internal UX GetCellMaterial(GX cell)
+        internal HeatMaterial GetCellMaterial(HeatMaterialCell cell)
         {
             if (cell == null)
             {
@@ -1496,7 +1486,7 @@ namespace A
             return this.Materials[cell.MaterialIndex - 1];
         }
 
-        private PX GetCellBoundary(CX cell)
+        private PX GetCellBoundary(HeatInterfaceCell cell)
         {
             if (cell == null)
             {
@@ -1679,12 +1669,12 @@ namespace A
                     // Starts min and max from the first cell so the range does not wrongly include
                     // 0.
                     minT = maxT = (float)this.GetCell(this.rowSegments[0].L, this.rowSegments[0].P).bi;
-                    foreach (WX node in this.rowSegments)
+                    foreach (HeatBlock node in this.rowSegments)
                     {
                         for (int i = node.L; i <= node.M; i++)
                         {
                             int j = node.P;
-                            KX cell = this.GetCell(i, j);
+                            HeatCell cell = this.GetCell(i, j);
                             if (cell != null)
                             {
                                 minT = Math.Min(minT, (float)cell.bi);
@@ -1713,12 +1703,12 @@ namespace A
 
                 if (this.rowSegments.Count > 0)
                 {
-                    foreach (WX node in this.rowSegments)
+                    foreach (HeatBlock node in this.rowSegments)
                     {
                         for (int i = node.L; i <= node.M; i++)
                         {
                             int j = node.P;
-                            KX cell = this.GetCell(i, j);
+                            HeatCell cell = this.GetCell(i, j);
                             if (cell != null)
                             {
                                 bool b = cell.GetPlotCoords(this, ref p1, ref p4);
@@ -1727,14 +1717,14 @@ namespace A
                                     new HeatNode(p4.X, p1.Y, (float)cell.bi),
                                     new HeatNode(p4.X, p4.Y, (float)cell.bi),
                                     new HeatNode(p1.X, p4.Y, (float)cell.bi));
-                                UX matOpt = this.GetCellMaterial(cell as GX);
+                                HeatMaterial matOpt = this.GetCellMaterial(cell as HeatMaterialCell);
                                 if (matOpt != null)
                                 {
                                     eleRect.colorArgb = matOpt.FillColor.ToArgb();
                                 }
                                 // A boundary colour would replace a material colour. A cell is one
                                 // kind or the other, so only one applies.
-                                PX bondOpt = this.GetCellBoundary(cell as CX);
+                                PX bondOpt = this.GetCellBoundary(cell as HeatInterfaceCell);
                                 if (bondOpt != null)
                                 {
                                     eleRect.colorArgb = bondOpt.FillColor.ToArgb();
