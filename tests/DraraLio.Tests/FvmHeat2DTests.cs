@@ -18,7 +18,7 @@ namespace DraraLio.Tests
         {
             // One row: a boundary cell at 20 °C, 10 cells of 0.02 m (lambda 0.5, then 0.04 from
             // x = 0.1), a boundary cell at -10 °C.
-            IFvmHeat2D fvm = (IFvmHeat2D)Type.GetType("A.AX, DraraLio").GetMethod("Create").Invoke(null, null);
+            IFvmHeat2D fvm = (IFvmHeat2D)Type.GetType("A.FvmHeatSolver2D, DraraLio").GetMethod("Create").Invoke(null, null);
             IFvmMaterial m1 = Make<IFvmMaterial>("A.HeatMaterial"), m2 = Make<IFvmMaterial>("A.HeatMaterial");
             m1.LambdaX = m1.LambdaY = 0.5;
             m2.LambdaX = m2.LambdaY = 0.04;

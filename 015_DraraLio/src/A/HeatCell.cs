@@ -85,7 +85,7 @@ namespace A
         /// </summary>
         /// <param name="solver"></param>
         /// <returns></returns>
-        public virtual double LambdaTop(AX solver)
+        public virtual double LambdaTop(FvmHeatSolver2D solver)
         {
             // The base cell gives zero for all conductivities, coefficients, properties and terms,
             // so a cell type that does not override them adds nothing.
@@ -95,7 +95,7 @@ namespace A
         /// <summary>
         /// x方向下面段导热系数
         /// </summary>
-        public virtual double LambdaBottom(AX solver)
+        public virtual double LambdaBottom(FvmHeatSolver2D solver)
         {
             return 0;
         }
@@ -103,7 +103,7 @@ namespace A
         /// <summary>
         /// y方向右面段导热系数
         /// </summary>
-        public virtual double LambdaRight(AX solver)
+        public virtual double LambdaRight(FvmHeatSolver2D solver)
         {
             return 0;
         }
@@ -111,37 +111,37 @@ namespace A
         /// <summary>
         /// y方向左面段导热系数
         /// </summary>
-        public virtual double LambdaLeft(AX solver)
+        public virtual double LambdaLeft(FvmHeatSolver2D solver)
         {
             return 0;
         }
 
-        public virtual double CoefficientTop(AX solver)
+        public virtual double CoefficientTop(FvmHeatSolver2D solver)
         {
             return 0;
         }
 
-        public virtual double CoefficientBottom(AX solver)
+        public virtual double CoefficientBottom(FvmHeatSolver2D solver)
         {
             return 0;
         }
 
-        public virtual double CoefficientRight(AX solver)
+        public virtual double CoefficientRight(FvmHeatSolver2D solver)
         {
             return 0;
         }
 
-        public virtual double CoefficientLeft(AX solver)
+        public virtual double CoefficientLeft(FvmHeatSolver2D solver)
         {
             return 0;
         }
 
-        public virtual double Density(AX solver)
+        public virtual double Density(FvmHeatSolver2D solver)
         {
             return 0;
         }
 
-        public virtual double SpecificHeat(AX solver)
+        public virtual double SpecificHeat(FvmHeatSolver2D solver)
         {
             return 0;
         }
@@ -224,7 +224,7 @@ namespace A
         /// <summary>
         /// 计算源项
         /// </summary>
-        public virtual void ComputeSource(AX solver)
+        public virtual void ComputeSource(FvmHeatSolver2D solver)
         {
             // The base cell holds no source, and subclasses start from this zero state.
             Source = GeneralizedSource = 0;
@@ -310,7 +310,7 @@ namespace A
         /// <summary>
         /// 计算源项
         /// </summary>
-        public override void ComputeSource(AX solver)
+        public override void ComputeSource(FvmHeatSolver2D solver)
         {
             double wid = solver.GetWidth(this);
             double len = solver.GetHeight(this);
@@ -375,7 +375,7 @@ namespace A
             return solver.PhysicalElements[m_ElementIndex - 1];
         }
 
-        public override void ComputeSource(AX solver)
+        public override void ComputeSource(FvmHeatSolver2D solver)
         {
             // The base call first clears both source terms, then Source is set from the physical
             // element, and GeneralizedSource stays zero.

@@ -16,9 +16,9 @@ namespace A
         /// Every section written below reads its counts and values through this solver, so it must
         /// hold a grid, materials and physical elements before Write is called.
         /// </summary>
-        AX m_Solver;
+        FvmHeatSolver2D m_Solver;
 
-        public HeatFileWriter(AX solver)
+        public HeatFileWriter(FvmHeatSolver2D solver)
         {
             m_Solver = solver;
         }

@@ -15,7 +15,7 @@ namespace A
         internal double am;
         internal double P;
         internal PointF ao;
-        internal AX b_;
+        internal FvmHeatSolver2D b_;
         Color m_FillColor = Color.LightGray;
 
         public PX()

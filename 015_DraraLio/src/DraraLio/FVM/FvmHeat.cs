@@ -11,7 +11,7 @@ namespace DraraLio.FVM
     {
         public static IFvmHeat2D CreateHeatSolver2D()
         {
-            return AX.Create();
+            return FvmHeatSolver2D.Create();
         }
 
         public static IFvmMaterial CreateMaterial()

@@ -14,7 +14,7 @@ namespace A
     /// i along x and j along y, and stored 0-based in grid.m_Cells. Material cells are HeatMaterialCell and boundary
     /// cells are HeatInterfaceCell. Call the Step00x methods in order before Solve.
     /// </summary>
-    internal class AX : HeatSolver2D, IFvmHeat2D
+    internal class FvmHeatSolver2D : HeatSolver2D, IFvmHeat2D
     {
         private Grid2D grid;
 
@@ -1141,7 +1141,7 @@ namespace A
         /// </summary>
         public static IFvmHeat2D Create()
         {
-            return new AX();
+            return new FvmHeatSolver2D();
         }
 
         /// <summary>
