@@ -29,7 +29,7 @@ namespace DraraLio.Tests
             xs[12] = xs[11] + 0.01;
             fvm.Step002_SetGrid(xs, new[] { 0.0, 0.3 });
             for (int i = 2; i <= 11; i++) fvm.Step003_SetCell(i, 1, i <= 6 ? id1 : id2);
-            IFvmBoundary warm = Make<IFvmBoundary>("A.PX"), cold = Make<IFvmBoundary>("A.PX");
+            IFvmBoundary warm = Make<IFvmBoundary>("A.FvmBoundary"), cold = Make<IFvmBoundary>("A.FvmBoundary");
             warm.SetAsRobin(20, 0);
             cold.SetAsRobin(-10, 0);
             fvm.Step005_SetBoundaryCell(1, 1, fvm.Step004_AddBoundary(warm));

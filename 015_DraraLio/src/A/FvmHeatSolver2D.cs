@@ -113,7 +113,7 @@ namespace A
                         }
                         else if (west != null)
                         {
-                            PX bc = this.GetCellBoundary(west as HeatInterfaceCell);
+                            FvmBoundary bc = this.GetCellBoundary(west as HeatInterfaceCell);
                             // MX.M uses al as a fixed face temperature with only the cell's own
                             // half resistance. MX.P imposes the flux P directly. MX.T adds a
                             // surface resistance 1/am in series for convection. Any other kind is
@@ -147,7 +147,7 @@ namespace A
                         }
                         else if (east != null)
                         {
-                            PX bc = this.GetCellBoundary(east as HeatInterfaceCell);
+                            FvmBoundary bc = this.GetCellBoundary(east as HeatInterfaceCell);
                             if (bc.an == MX.M)
                             {
                                 eastFlux = 1d / cell.bm * height * (cell.bi - bc.al);
@@ -172,7 +172,7 @@ namespace A
                         }
                         else if (south != null)
                         {
-                            PX bc = this.GetCellBoundary(south as HeatInterfaceCell);
+                            FvmBoundary bc = this.GetCellBoundary(south as HeatInterfaceCell);
                             if (bc.an == MX.M)
                             {
                                 southFlux = 1d / cell.bn * width * (bc.al - cell.bi);
@@ -197,7 +197,7 @@ namespace A
                         }
                         else if (north != null)
                         {
-                            PX bc = this.GetCellBoundary(north as HeatInterfaceCell);
+                            FvmBoundary bc = this.GetCellBoundary(north as HeatInterfaceCell);
                             if (bc.an == MX.M)
                             {
                                 northFlux = 1d / cell.bn * width * (cell.bi - bc.al);
@@ -547,7 +547,7 @@ namespace A
                     }
                     else if (cell is HeatInterfaceCell)
                     {
-                        PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
+                        FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                         // Fixed-temperature boundary row: diagonal -1 with right-hand side -al, so
                         // the equation reduces to T = al.
                         if (bc.an == MX.M)
@@ -623,7 +623,7 @@ namespace A
                     double rhs = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
+                        FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                         if (bc.am > 1e-08)
                         {
                             rhs -= bc.al * bc.am * height;
@@ -725,7 +725,7 @@ namespace A
                 }
                 else if (cell is HeatInterfaceCell)
                 {
-                    PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
+                    FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                     if (bc.an == MX.M)
                     {
                         diag = -1d;
@@ -874,7 +874,7 @@ namespace A
                 double right = 0d;
                 if (cell is HeatInterfaceCell)
                 {
-                    PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
+                    FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                     if (bc.am > 1e-08)
                     {
                         right -= bc.al * bc.am * boundaryFace;
@@ -929,7 +929,7 @@ namespace A
                 }
                 else if (cell is HeatInterfaceCell)
                 {
-                    PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
+                    FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                     if (bc.an == MX.M)
                     {
                         diag = -1d;
@@ -997,7 +997,7 @@ namespace A
                 double right = 0d;
                 if (cell is HeatInterfaceCell)
                 {
-                    PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
+                    FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                     if (bc.am > 1e-08)
                     {
                         right -= bc.al * bc.am * height;
@@ -1048,7 +1048,7 @@ namespace A
                 }
                 else if (cell is HeatInterfaceCell)
                 {
-                    PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
+                    FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                     if (bc.an == MX.M)
                     {
                         diag = -1d;
@@ -1116,7 +1116,7 @@ namespace A
                 double right = 0d;
                 if (cell is HeatInterfaceCell)
                 {
-                    PX bc = this.GetCellBoundary(cell as HeatInterfaceCell);
+                    FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                     if (bc.am > 1e-08)
                     {
                         right -= bc.al * bc.am * width;
@@ -1185,7 +1185,7 @@ namespace A
         /// </summary>
         public int Step004_AddBoundary(IFvmBoundary boun)
         {
-            PX b = boun as PX;
+            FvmBoundary b = boun as FvmBoundary;
             b.b_ = this;
             if (b.an != MX.P && b.an != MX.L)
             {
@@ -1486,7 +1486,7 @@ namespace A
             return this.Materials[cell.MaterialIndex - 1];
         }
 
-        private PX GetCellBoundary(HeatInterfaceCell cell)
+        private FvmBoundary GetCellBoundary(HeatInterfaceCell cell)
         {
             if (cell == null)
             {
@@ -1724,7 +1724,7 @@ namespace A
                                 }
                                 // A boundary colour would replace a material colour. A cell is one
                                 // kind or the other, so only one applies.
-                                PX bondOpt = this.GetCellBoundary(cell as HeatInterfaceCell);
+                                FvmBoundary bondOpt = this.GetCellBoundary(cell as HeatInterfaceCell);
                                 if (bondOpt != null)
                                 {
                                     eleRect.colorArgb = bondOpt.FillColor.ToArgb();

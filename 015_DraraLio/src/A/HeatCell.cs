@@ -381,7 +381,7 @@ namespace A
             // element, and GeneralizedSource stays zero.
             base.ComputeSource(solver);
             // set the element mass.
-            PX en = solver.GetCellData(this) as PX;
+            FvmBoundary en = solver.GetCellData(this) as FvmBoundary;
             Source = en.al;
         }
 

@@ -162,7 +162,7 @@ namespace A
 
                     for (int i = 1; i <= m_Solver.PhysicalElements.Count; i++)
                     {
-                        PX item = m_Solver.PhysicalElements[i - 1];
+                        FvmBoundary item = m_Solver.PhysicalElements[i - 1];
                         string line = string.Format(GI.L(7966),
                             new object[] { i, (int)item.an, item.al, item.am, item.P, item.ao.X, item.ao.Y, 0.0 });
                         sw.WriteLine(line);

@@ -18,7 +18,7 @@ namespace A
         /// <summary>
         /// 物元
         /// </summary>
-        protected List<PX> m_PhysicalElements = new List<PX>();
+        protected List<FvmBoundary> m_PhysicalElements = new List<FvmBoundary>();
 
         /// <summary>
         /// X方向加密后，追加的节点坐标
@@ -54,7 +54,7 @@ namespace A
         /// <summary>
         /// 物元
         /// </summary>
-        public List<PX> PhysicalElements { get { return m_PhysicalElements; } set { m_PhysicalElements = value; } }
+        public List<FvmBoundary> PhysicalElements { get { return m_PhysicalElements; } set { m_PhysicalElements = value; } }
 
         /// <summary>
         /// X方向加密后，追加的节点坐标

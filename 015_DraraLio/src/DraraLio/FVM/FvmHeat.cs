@@ -24,7 +24,7 @@ namespace DraraLio.FVM
         /// </summary>
         public static IFvmBoundary CreateBoundary(double x, double y)
         {
-            PX boundary = new PX();
+            FvmBoundary boundary = new FvmBoundary();
             boundary.ao = new PointF((float)x, (float)y);
             return boundary;
         }

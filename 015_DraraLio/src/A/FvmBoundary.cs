@@ -8,7 +8,7 @@ namespace A
     /// surface conductance am (1/Rs), heat flux P. ao is the boundary's direction and b_ the solver
     /// it was added to.
     /// </summary>
-    class PX : IFvmBoundary, IFvmCellData
+    class FvmBoundary : IFvmBoundary, IFvmCellData
     {
         internal MX an = MX.L;
         internal double al;
@@ -18,7 +18,7 @@ namespace A
         internal FvmHeatSolver2D b_;
         Color m_FillColor = Color.LightGray;
 
-        public PX()
+        public FvmBoundary()
         {
         }
 
