@@ -10,7 +10,7 @@ namespace A
     /// </summary>
     class FvmBoundary : IFvmBoundary, IFvmCellData
     {
-        internal MX an = MX.L;
+        internal FvmBoundaryKind an = FvmBoundaryKind.Adiabatic;
         internal double al;
         internal double am;
         internal double P;
@@ -24,7 +24,7 @@ namespace A
 
         public void SetAsAdiabat()
         {
-            an = MX.L;
+            an = FvmBoundaryKind.Adiabatic;
             am = 0;
             P = 0;
         }
@@ -38,19 +38,19 @@ namespace A
             al = t;
             if (Rs < 1e-8)
             {
-                an = MX.M;
+                an = FvmBoundaryKind.FixedTemperature;
                 am = 0;
             }
             else
             {
-                an = MX.T;
+                an = FvmBoundaryKind.Convection;
                 am = 1 / Rs;
             }
         }
 
         public void SetHeatFlux(double q)
         {
-            an = MX.P;
+            an = FvmBoundaryKind.HeatFlux;
             P = q;
         }
 

@@ -114,21 +114,21 @@ namespace A
                         else if (west != null)
                         {
                             FvmBoundary bc = this.GetCellBoundary(west as HeatInterfaceCell);
-                            // MX.M uses al as a fixed face temperature with only the cell's own
-                            // half resistance. MX.P imposes the flux P directly. MX.T adds a
+                            // FvmBoundaryKind.FixedTemperature uses al as a fixed face temperature with only the cell's own
+                            // half resistance. FvmBoundaryKind.HeatFlux imposes the flux P directly. FvmBoundaryKind.Convection adds a
                             // surface resistance 1/am in series for convection. Any other kind is
                             // adiabatic.
-                            if (bc.an == MX.M)
+                            if (bc.an == FvmBoundaryKind.FixedTemperature)
                             {
                                 westFlux = 1d / cell.bm * height * (bc.al - cell.bi);
                             }
-                            else if (bc.an == MX.P)
+                            else if (bc.an == FvmBoundaryKind.HeatFlux)
                             {
                                 // An imposed flux counts as inflow on the west side, so east and
                                 // north negate it below to keep the same inward sign.
                                 westFlux = bc.P * height;
                             }
-                            else if (bc.an == MX.T)
+                            else if (bc.an == FvmBoundaryKind.Convection)
                             {
                                 // Convection: surface resistance 1/am in series with the cell half
                                 // resistance bm. Example: am 10, bm 0.1, height 1, al - bi = 20
@@ -148,15 +148,15 @@ namespace A
                         else if (east != null)
                         {
                             FvmBoundary bc = this.GetCellBoundary(east as HeatInterfaceCell);
-                            if (bc.an == MX.M)
+                            if (bc.an == FvmBoundaryKind.FixedTemperature)
                             {
                                 eastFlux = 1d / cell.bm * height * (cell.bi - bc.al);
                             }
-                            else if (bc.an == MX.P)
+                            else if (bc.an == FvmBoundaryKind.HeatFlux)
                             {
                                 eastFlux = -bc.P * height;
                             }
-                            else if (bc.an == MX.T)
+                            else if (bc.an == FvmBoundaryKind.Convection)
                             {
                                 eastFlux = 1d / (cell.bm + 1d / bc.am) * height * (cell.bi - bc.al);
                             }
@@ -173,15 +173,15 @@ namespace A
                         else if (south != null)
                         {
                             FvmBoundary bc = this.GetCellBoundary(south as HeatInterfaceCell);
-                            if (bc.an == MX.M)
+                            if (bc.an == FvmBoundaryKind.FixedTemperature)
                             {
                                 southFlux = 1d / cell.bn * width * (bc.al - cell.bi);
                             }
-                            else if (bc.an == MX.P)
+                            else if (bc.an == FvmBoundaryKind.HeatFlux)
                             {
                                 southFlux = bc.P * width;
                             }
-                            else if (bc.an == MX.T)
+                            else if (bc.an == FvmBoundaryKind.Convection)
                             {
                                 southFlux = 1d / (1d / bc.am + cell.bn) * width * (bc.al - cell.bi);
                             }
@@ -198,15 +198,15 @@ namespace A
                         else if (north != null)
                         {
                             FvmBoundary bc = this.GetCellBoundary(north as HeatInterfaceCell);
-                            if (bc.an == MX.M)
+                            if (bc.an == FvmBoundaryKind.FixedTemperature)
                             {
                                 northFlux = 1d / cell.bn * width * (cell.bi - bc.al);
                             }
-                            else if (bc.an == MX.P)
+                            else if (bc.an == FvmBoundaryKind.HeatFlux)
                             {
                                 northFlux = -bc.P * width;
                             }
-                            else if (bc.an == MX.T)
+                            else if (bc.an == FvmBoundaryKind.Convection)
                             {
                                 northFlux = 1d / (cell.bn + 1d / bc.am) * width * (cell.bi - bc.al);
                             }
@@ -550,7 +550,7 @@ namespace A
                         FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                         // Fixed-temperature boundary row: diagonal -1 with right-hand side -al, so
                         // the equation reduces to T = al.
-                        if (bc.an == MX.M)
+                        if (bc.an == FvmBoundaryKind.FixedTemperature)
                         {
                             diag = -1d;
                         }
@@ -581,7 +581,7 @@ namespace A
                         double up = 0d;
                         if (cell is HeatInterfaceCell)
                         {
-                            if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
+                            if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
                             {
                                 up = 0d;
                             }
@@ -602,7 +602,7 @@ namespace A
                         double low = 0d;
                         if (cell is HeatInterfaceCell)
                         {
-                            if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
+                            if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
                             {
                                 low = 0d;
                             }
@@ -726,7 +726,7 @@ namespace A
                 else if (cell is HeatInterfaceCell)
                 {
                     FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
-                    if (bc.an == MX.M)
+                    if (bc.an == FvmBoundaryKind.FixedTemperature)
                     {
                         diag = -1d;
                     }
@@ -774,7 +774,7 @@ namespace A
                     double up = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
                         {
                             up = 0d;
                         }
@@ -799,7 +799,7 @@ namespace A
                     double low = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
                         {
                             low = 0d;
                         }
@@ -826,7 +826,7 @@ namespace A
                     double toNorth = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
                         {
                             toNorth = 0d;
                         }
@@ -851,7 +851,7 @@ namespace A
                     double toSouth = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
                         {
                             toSouth = 0d;
                         }
@@ -930,7 +930,7 @@ namespace A
                 else if (cell is HeatInterfaceCell)
                 {
                     FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
-                    if (bc.an == MX.M)
+                    if (bc.an == FvmBoundaryKind.FixedTemperature)
                     {
                         diag = -1d;
                     }
@@ -957,7 +957,7 @@ namespace A
                     double up = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
                         {
                             up = 0d;
                         }
@@ -978,7 +978,7 @@ namespace A
                     double low = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
                         {
                             low = 0d;
                         }
@@ -1049,7 +1049,7 @@ namespace A
                 else if (cell is HeatInterfaceCell)
                 {
                     FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
-                    if (bc.an == MX.M)
+                    if (bc.an == FvmBoundaryKind.FixedTemperature)
                     {
                         diag = -1d;
                     }
@@ -1076,7 +1076,7 @@ namespace A
                     double up = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
                         {
                             up = 0d;
                         }
@@ -1097,7 +1097,7 @@ namespace A
                     double low = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == MX.M)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
                         {
                             low = 0d;
                         }
@@ -1180,14 +1180,14 @@ namespace A
         }
 
         /// <summary>
-        /// Returns the 1-based boundary id for Step005. Kinds other than MX.P and MX.L widen the
+        /// Returns the 1-based boundary id for Step005. Kinds other than FvmBoundaryKind.HeatFlux and FvmBoundaryKind.Adiabatic widen the
         /// temperature range ax..ay, and az is its span.
         /// </summary>
         public int Step004_AddBoundary(IFvmBoundary boun)
         {
             FvmBoundary b = boun as FvmBoundary;
             b.b_ = this;
-            if (b.an != MX.P && b.an != MX.L)
+            if (b.an != FvmBoundaryKind.HeatFlux && b.an != FvmBoundaryKind.Adiabatic)
             {
                 this.ax = Math.Min(this.ax, b.al);
                 this.ay = Math.Max(this.ay, b.al);
