@@ -1589,8 +1589,8 @@ namespace A
         }
 
         /// <summary>
-        /// Rebuilds segments and topology before solving. Any exception becomes false. TX.H and
-        /// unlisted types return false without solving. TX.T runs SolveAdi.
+        /// Rebuilds segments and topology before solving. Any exception becomes false. FvmSolveType.UnsteadyTriDiagonal and
+        /// unlisted types return false without solving. FvmSolveType.SteadyTriDiagonal runs SolveAdi.
         /// </summary>
         public bool Solve(eIFvmHeat2DSolveType type)
         {
@@ -1600,18 +1600,18 @@ namespace A
             {
                 this.PartitioningIntoCells();
                 this.GenTopNodes();
-                switch ((TX)type)
+                switch ((FvmSolveType)type)
                 {
-                    case TX.M:
+                    case FvmSolveType.SteadyIterative:
                         result = this.SolveExplicit();
                         break;
-                    case TX.P:
+                    case FvmSolveType.UnsteadyIterative:
                         result = this.SolveExplicitStep();
                         break;
-                    case TX.T:
+                    case FvmSolveType.SteadyTriDiagonal:
                         result = this.SolveAdi(0d);
                         break;
-                    case TX.H:
+                    case FvmSolveType.UnsteadyTriDiagonal:
                         break;
                 }
                 return result;
