@@ -11,12 +11,12 @@ namespace A
     public int n1__ = -1, n2__ = -1, n3_nmr__ = -1;
     public double value_1__, cal_temp__;
 
-    public FX(XX t) :
+    public FX(FemBoundaryKind t) :
       base(t)
     {
-      // Only H, U and W are accepted. Any other type code throws, including a cast from a raw
+      // Only FixedTemperature, HeatFlux and Convection are accepted. Any other type code throws, including a cast from a raw
       // integer.
-      if (t != XX.H && t != XX.U && t != XX.W)
+      if (t != FemBoundaryKind.FixedTemperature && t != FemBoundaryKind.HeatFlux && t != FemBoundaryKind.Convection)
       {
         throw new Exception(GI.L(8690));
       }
@@ -24,7 +24,7 @@ namespace A
 
     public FX(int type, int sec, int n1, int n2, int n3,
       double value, double value2) :
-      this((XX)type)
+      this((FemBoundaryKind)type)
     {
       this.sec__ = sec;
       this.n1__ = n1;
@@ -33,7 +33,7 @@ namespace A
       this.value_1__ = value;
       this.cal_temp__ = value2;
     }
-    public FX(XX type, int sec, int n1, int n2, int n3,
+    public FX(FemBoundaryKind type, int sec, int n1, int n2, int n3,
       double value, double value2) :
       this(type)
     {
@@ -107,7 +107,7 @@ namespace A
     }
 
     /// <summary>
-    /// This is a no-op, so U faces leave the system unchanged.
+    /// This is a no-op, so HeatFlux faces leave the system unchanged.
     /// </summary>
     protected static void FemBc_N_Type(DraraLio.FemTopology.FemBaseStructure fem,
       int mit )
@@ -319,9 +319,9 @@ namespace A
 
       HH = value_1__;
 
-      // Only convective (W) faces report a flow: coefficient times (ambient minus the face's mean
+      // Only convective faces report a flow: coefficient times (ambient minus the face's mean
       // nodal temperature). The resistance is 1/coefficient.
-      if (m_owner == XX.W)
+      if (m_owner == FemBoundaryKind.Convection)
       {
         if (System.Math.Abs(value_1__) > 1e-8)
         {
@@ -350,17 +350,17 @@ namespace A
     {
       switch (m_owner)
       {
-        case XX.H:
+        case FemBoundaryKind.FixedTemperature:
           FemBc_W_Type(fem, n1__, value_1__);
           FemBc_W_Type(fem, n2__, value_1__);
           FemBc_W_Type(fem, n3_nmr__, value_1__);
           break;
-        case XX.U:
+        case FemBoundaryKind.HeatFlux:
           FemBc_N_Type(fem, n1__);
           FemBc_N_Type(fem, n2__);
           FemBc_N_Type(fem, n3_nmr__);
           break;
-        case XX.W:
+        case FemBoundaryKind.Convection:
           FemBc_TypeDiffTemp(fem);
           break;
       }

@@ -11,13 +11,13 @@ namespace A
         /// <summary>
         /// 所属对象
         /// </summary>
-        protected XX m_owner;
+        protected FemBoundaryKind m_owner;
 
         /// <summary>
         /// 构造函数
         /// </summary>
         /// <param name="owner">所属对象</param>
-        public FemSolverBase(XX owner)
+        public FemSolverBase(FemBoundaryKind owner)
         {
             // The owner is stored as passed; no null check is made.
             m_owner = owner;

@@ -14,7 +14,7 @@ namespace A
     {
       n4_nmr__ = n4;
     }
-    public VX(XX type, int sec, int n1, int n2, int n3, int n4, double value, double value2) :
+    public VX(FemBoundaryKind type, int sec, int n1, int n2, int n3, int n4, double value, double value2) :
       base(type, sec, n1, n2, n3, value, value2)
     {
       n4_nmr__ = n4;
@@ -28,22 +28,22 @@ namespace A
 
     public override void Set_Bc(DraraLio.FemTopology.FemBaseStructure fem)
     {
-      // Types other than H, U and W add nothing to the system.
+      // Types other than FixedTemperature, HeatFlux and Convection add nothing to the system.
       switch (m_owner)
       {
-        case XX.H:
+        case FemBoundaryKind.FixedTemperature:
           FemBc_W_Type(fem, n1__, value_1__);
           FemBc_W_Type(fem, n2__, value_1__);
           FemBc_W_Type(fem, n3_nmr__, value_1__);
           FemBc_W_Type(fem, n4_nmr__, value_1__);
           break;
-        case XX.U:
+        case FemBoundaryKind.HeatFlux:
           FemBc_N_Type(fem, n1__);
           FemBc_N_Type(fem, n2__);
           FemBc_N_Type(fem, n3_nmr__);
           FemBc_N_Type(fem, n4_nmr__);
           break;
-        case XX.W:
+        case FemBoundaryKind.Convection:
           FemBc_TypeRobin1(fem);
           break;
       }
@@ -203,7 +203,7 @@ namespace A
       HH = value_1__;
 
       // For other types, HH holds the raw first value and tempCoef and rsCoef stay zero.
-      if (m_owner == XX.W)
+      if (m_owner == FemBoundaryKind.Convection)
       {
         if (System.Math.Abs(value_1__) > 1e-8)
         {

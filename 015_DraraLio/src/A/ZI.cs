@@ -134,7 +134,7 @@ namespace A
         int n3 = 0;
         int n4 = 0;
 
-        XX type = XX.L;
+        FemBoundaryKind type = FemBoundaryKind.None;
 
         alstr = base.ReadTokens();
         int naAnz = Convert.ToInt32(alstr[0]);
@@ -157,14 +157,14 @@ namespace A
           switch (secTypes[k])
           {
             case 1:
-              type = XX.H;
+              type = FemBoundaryKind.FixedTemperature;
               break;
             case 3:
-              type = XX.W;
+              type = FemBoundaryKind.Convection;
               break;
             case 2:
             default:
-              type = XX.U;
+              type = FemBoundaryKind.HeatFlux;
               break;
           }
 
