@@ -129,12 +129,12 @@ namespace A
         return;
       }
 
-      var ohp = JX.U(ans1, cross1);
+      var ohp = RigidTransform.ToLocalFrame(ans1, cross1);
 
       DraraLio.FemMath.FemVector[] totalAns = new DraraLio.FemMath.FemVector[4];
-      totalAns[1] = ohp.M(ans1);
-      totalAns[2] = ohp.M(ans2);
-      totalAns[3] = ohp.M(ans3);
+      totalAns[1] = ohp.Apply(ans1);
+      totalAns[2] = ohp.Apply(ans2);
+      totalAns[3] = ohp.Apply(ans3);
 
       // Gives a third of the triangle area times the coefficient. The Normalize return value is
       // taken as the cross-product length, which is twice the area.

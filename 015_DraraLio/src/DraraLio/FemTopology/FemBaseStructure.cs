@@ -230,12 +230,12 @@ namespace DraraLio.FemTopology
         {
             // Angles are converted from degrees to radians; the three axis rotations are combined
             // into one transform before it is applied to every node.
-            JX rotation = JX.H(JX.P(rx * Math.PI / 180), JX.T(ry * Math.PI / 180));
-            rotation = JX.H(rotation, JX.H(rz * Math.PI / 180));
+            RigidTransform rotation = RigidTransform.Multiply(RigidTransform.RotationX(rx * Math.PI / 180), RigidTransform.RotationY(ry * Math.PI / 180));
+            rotation = RigidTransform.Multiply(rotation, RigidTransform.RotationZ(rz * Math.PI / 180));
 
             for (int i = 1; i <= m_coords.CntNodes; ++i)
             {
-                FemVector p = rotation.M(m_coords.GetCoordinate(i));
+                FemVector p = rotation.Apply(m_coords.GetCoordinate(i));
                 // Only the first dim (3) coordinate columns are written back, and node rows are
                 // 1-based.
                 for (int j = 1; j <= dim; ++j)

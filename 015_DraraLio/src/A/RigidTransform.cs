@@ -5,18 +5,18 @@ namespace A
     /// <summary>
     /// Rigid 3D transform: a rotation R and a translation t, applied to a point p as R·p + t.
     /// </summary>
-    class JX
+    class RigidTransform
     {
         private readonly double[,] r = new double[3, 3];
         private readonly double[] t = new double[3];
 
-        private JX()
+        private RigidTransform()
         {
         }
 
-        private static JX Rotation(double[,] m)
+        private static RigidTransform Rotation(double[,] m)
         {
-            JX result = new JX();
+            RigidTransform result = new RigidTransform();
             System.Array.Copy(m, result.r, 9);
             return result;
         }
@@ -24,7 +24,7 @@ namespace A
         /// <summary>
         /// Rotation about the x axis by angle (radians).
         /// </summary>
-        public static JX P(double angle)
+        public static RigidTransform RotationX(double angle)
         {
             double c = System.Math.Cos(angle), s = System.Math.Sin(angle);
             return Rotation(new double[,] { { 1, 0, 0 }, { 0, c, -s }, { 0, s, c } });
@@ -33,7 +33,7 @@ namespace A
         /// <summary>
         /// Rotation about the y axis by angle (radians).
         /// </summary>
-        public static JX T(double angle)
+        public static RigidTransform RotationY(double angle)
         {
             double c = System.Math.Cos(angle), s = System.Math.Sin(angle);
             return Rotation(new double[,] { { c, 0, s }, { 0, 1, 0 }, { -s, 0, c } });
@@ -42,7 +42,7 @@ namespace A
         /// <summary>
         /// Rotation about the z axis by angle (radians).
         /// </summary>
-        public static JX H(double angle)
+        public static RigidTransform RotationZ(double angle)
         {
             double c = System.Math.Cos(angle), s = System.Math.Sin(angle);
             return Rotation(new double[,] { { c, -s, 0 }, { s, c, 0 }, { 0, 0, 1 } });
@@ -51,9 +51,9 @@ namespace A
         /// <summary>
         /// The transform a·b: b is applied first, then a.
         /// </summary>
-        public static JX H(JX a, JX b)
+        public static RigidTransform Multiply(RigidTransform a, RigidTransform b)
         {
-            JX result = new JX();
+            RigidTransform result = new RigidTransform();
             for (int i = 0; i < 3; i++)
             {
                 for (int j = 0; j < 3; j++)
@@ -76,14 +76,14 @@ namespace A
         /// The transform into a local frame whose origin is the given point and whose z axis is
         /// the given normal: the point goes to (0,0,0), points along the normal to (0,0,z).
         /// </summary>
-        public static JX U(FemVector origin, FemVector normal)
+        public static RigidTransform ToLocalFrame(FemVector origin, FemVector normal)
         {
             FemVector ez = normal.Normalized();
             // Any axis not parallel to the normal gives the local x axis.
             FemVector helper = System.Math.Abs(ez[1]) < 0.9 ? new FemVector(1.0, 0.0, 0.0) : new FemVector(0.0, 1.0, 0.0);
             FemVector ex = FemVector.CrossProduct(helper, ez).Normalized();
             FemVector ey = FemVector.CrossProduct(ez, ex);
-            JX result = new JX();
+            RigidTransform result = new RigidTransform();
             for (int j = 0; j < 3; j++)
             {
                 result.r[0, j] = ex[j + 1];
@@ -103,7 +103,7 @@ namespace A
         /// <summary>
         /// The transformed point.
         /// </summary>
-        public FemVector M(FemVector p)
+        public FemVector Apply(FemVector p)
         {
             FemVector result = new FemVector(3);
             for (int i = 0; i < 3; i++)
