@@ -276,7 +276,7 @@ namespace A
             value2 = Convert.ToDouble(alstr[7]);
           }
 
-          fem__.m_solvers[i] = new FX(type, sec, n1, n2, n3, value, value2);
+          fem__.m_solvers[i] = new TriangleBoundaryFace(type, sec, n1, n2, n3, value, value2);
         }
 
       }

@@ -4,7 +4,7 @@ using System.Windows.Forms;
 
 namespace A
 {
-  class VX : FX, DraraLio.FemTopology.IFemBoundaryElement, IDisposable
+  class VX : TriangleBoundaryFace, DraraLio.FemTopology.IFemBoundaryElement, IDisposable
   {
 
     #region Constructors ( 2 )

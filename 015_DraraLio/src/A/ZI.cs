@@ -174,7 +174,7 @@ namespace A
             n2 = Convert.ToInt32(alstr[3]);
             n3 = Convert.ToInt32(alstr[4]);
             // The node order is reversed when the face is built, which flips the face's winding.
-            fem__.m_solvers[i] = new FX(type, k, n3, n2, n1, secValues[k], secValues2[k]);
+            fem__.m_solvers[i] = new TriangleBoundaryFace(type, k, n3, n2, n1, secValues[k], secValues2[k]);
           }
           else if (alstr.Length == 6)
           {

@@ -94,10 +94,10 @@ namespace DraraLio
           m_elements[i].AssembleStiffness(this);
         }
 
-        List<FX> fixedFaces = new List<FX>();
+        List<TriangleBoundaryFace> fixedFaces = new List<TriangleBoundaryFace>();
         for (int i = 1; i <= m_solvers.Count; i++)
         {
-          FX face = m_solvers[i] as FX;
+          TriangleBoundaryFace face = m_solvers[i] as TriangleBoundaryFace;
           if (face == null)
           {
             continue;
@@ -117,7 +117,7 @@ namespace DraraLio
         Dictionary<int, int[]> rowCols = new Dictionary<int, int[]>();
         Dictionary<int, double[]> rowVals = new Dictionary<int, double[]>();
         Dictionary<int, double> rowLoads = new Dictionary<int, double>();
-        foreach (FX face in fixedFaces)
+        foreach (TriangleBoundaryFace face in fixedFaces)
         {
           foreach (int node in face.Nodes)
           {
@@ -133,7 +133,7 @@ namespace DraraLio
             }
           }
         }
-        foreach (FX face in fixedFaces)
+        foreach (TriangleBoundaryFace face in fixedFaces)
         {
           face.Set_Bc(this);
         }
@@ -180,7 +180,7 @@ namespace DraraLio
       BoundaryFlowEntry3D entry = null;
       for (int i = 1; i <= m_solvers.Count; i++)
       {
-        FX face = m_solvers[i] as FX;
+        TriangleBoundaryFace face = m_solvers[i] as TriangleBoundaryFace;
         if (face == null || face.Section != section)
         {
           continue;

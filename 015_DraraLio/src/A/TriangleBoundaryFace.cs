@@ -5,13 +5,13 @@ using System.Windows.Forms;
 
 namespace A
 {
-  class FX : FemSolverBase, DraraLio.FemTopology.IFemBoundaryElement, IDisposable
+  class TriangleBoundaryFace : FemSolverBase, DraraLio.FemTopology.IFemBoundaryElement, IDisposable
   {
     public int sec__ = -1;
     public int n1__ = -1, n2__ = -1, n3_nmr__ = -1;
     public double value_1__, cal_temp__;
 
-    public FX(FemBoundaryKind t) :
+    public TriangleBoundaryFace(FemBoundaryKind t) :
       base(t)
     {
       // Only FixedTemperature, HeatFlux and Convection are accepted. Any other type code throws, including a cast from a raw
@@ -22,7 +22,7 @@ namespace A
       }
     }
 
-    public FX(int type, int sec, int n1, int n2, int n3,
+    public TriangleBoundaryFace(int type, int sec, int n1, int n2, int n3,
       double value, double value2) :
       this((FemBoundaryKind)type)
     {
@@ -33,7 +33,7 @@ namespace A
       this.value_1__ = value;
       this.cal_temp__ = value2;
     }
-    public FX(FemBoundaryKind type, int sec, int n1, int n2, int n3,
+    public TriangleBoundaryFace(FemBoundaryKind type, int sec, int n1, int n2, int n3,
       double value, double value2) :
       this(type)
     {
