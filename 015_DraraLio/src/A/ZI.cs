@@ -182,7 +182,7 @@ namespace A
             n2 = Convert.ToInt32(alstr[3]);
             n3 = Convert.ToInt32(alstr[4]);
             n4 = Convert.ToInt32(alstr[5]);
-            fem__.m_solvers[i] = new VX(type, k, n4, n3, n2, n1, secValues[k], secValues2[k]);
+            fem__.m_solvers[i] = new QuadBoundaryFace(type, k, n4, n3, n2, n1, secValues[k], secValues2[k]);
           }
 
 

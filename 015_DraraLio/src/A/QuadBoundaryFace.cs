@@ -4,17 +4,17 @@ using System.Windows.Forms;
 
 namespace A
 {
-  class VX : TriangleBoundaryFace, DraraLio.FemTopology.IFemBoundaryElement, IDisposable
+  class QuadBoundaryFace : TriangleBoundaryFace, DraraLio.FemTopology.IFemBoundaryElement, IDisposable
   {
 
     #region Constructors ( 2 )
 
-    public VX(int type, int sec, int n1, int n2, int n3, int n4, double value, double value2) :
+    public QuadBoundaryFace(int type, int sec, int n1, int n2, int n3, int n4, double value, double value2) :
       base(type, sec, n1, n2, n3, value, value2)
     {
       n4_nmr__ = n4;
     }
-    public VX(FemBoundaryKind type, int sec, int n1, int n2, int n3, int n4, double value, double value2) :
+    public QuadBoundaryFace(FemBoundaryKind type, int sec, int n1, int n2, int n3, int n4, double value, double value2) :
       base(type, sec, n1, n2, n3, value, value2)
     {
       n4_nmr__ = n4;
