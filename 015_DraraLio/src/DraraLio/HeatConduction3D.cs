@@ -48,10 +48,10 @@ namespace DraraLio
         excepion = null;
         Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture;
         m_materials = new MaterialPropertyTable();
-        new ZI(this, new StreamReader(files[0])).ReadCoordinates();
-        new ZI(this, new StreamReader(files[1])).ReadElements();
-        new ZI(this, new StreamReader(files[2])).ReadMaterialTable();
-        new ZI(this, new StreamReader(files[3])).ReadBoundaries();
+        new Fem3DFileReader(this, new StreamReader(files[0])).ReadCoordinates();
+        new Fem3DFileReader(this, new StreamReader(files[1])).ReadElements();
+        new Fem3DFileReader(this, new StreamReader(files[2])).ReadMaterialTable();
+        new Fem3DFileReader(this, new StreamReader(files[3])).ReadBoundaries();
         resultFile = files.Length > 4 ? files[4] : null;
         return true;
       }

@@ -3,9 +3,9 @@ using System.IO;
 
 namespace A
 {
-  class ZI : SX
+  class Fem3DFileReader : SX
   {
-    public ZI(DraraLio.HeatConduction3D fem, StreamReader sr) :
+    public Fem3DFileReader(DraraLio.HeatConduction3D fem, StreamReader sr) :
       base(fem,sr)
     {
     }
@@ -37,7 +37,7 @@ namespace A
       }
       finally
       {
-        // Each reader closes the stream even on success, so one ZI instance can run only one Read*
+        // Each reader closes the stream even on success, so one Fem3DFileReader instance can run only one Read*
         // method.
         sr__.Close();
       }
