@@ -3,7 +3,7 @@ using System.IO;
 
 namespace A
 {
-  class Fem3DFileReader : SX
+  class Fem3DFileReader : Fem3DReaderBase
   {
     public Fem3DFileReader(DraraLio.HeatConduction3D fem, StreamReader sr) :
       base(fem,sr)

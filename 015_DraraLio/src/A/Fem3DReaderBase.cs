@@ -3,7 +3,7 @@ using System;
 
 namespace A
 {
-  class SX
+  class Fem3DReaderBase
   {
     protected DraraLio.HeatConduction3D fem__;
     protected System.IO.StreamReader sr__;
@@ -11,7 +11,7 @@ namespace A
     protected int lineNr__;
 
 
-    public SX(DraraLio.HeatConduction3D fem,
+    public Fem3DReaderBase(DraraLio.HeatConduction3D fem,
       System.IO.StreamReader sr)
     {
       fem__ = fem;
