@@ -5,14 +5,14 @@ namespace A
 	/// <summary>
 	/// Pair of node numbers.
 	/// </summary>
-	internal class JI
+	internal class NodePair
 	{
 		/// <summary>
 		/// -1 marks an unset node; the constructor always overwrites both values.
 		/// </summary>
 		public int L = -1, M = -1;
 
-		public JI(int node1, int node2)
+		public NodePair(int node1, int node2)
 		{
 			this.L = node1;
 			this.M = node2;
@@ -22,22 +22,22 @@ namespace A
 	/// <summary>
 	/// Edge of a triangle element.
 	/// </summary>
-	internal class MI
+	internal class TriangleEdge
 	{
 		public int L;
 		public int M;
-		public ET du;
+		public TriangleElement du;
 		/// <summary>
 		/// Link to another edge, so edges can be chained in a list; this class never sets it.
 		/// </summary>
-		public MI dv;
+		public TriangleEdge dv;
 		/// <summary>
 		/// Per-edge value; the first TriangleElement constructor takes the largest of the three as
 		/// the element size.
 		/// </summary>
 		public double dw;
 
-		public MI(ET triangle, int node1, int node2, double value)
+		public TriangleEdge(TriangleElement triangle, int node1, int node2, double value)
 		{
 			du = triangle;
 			L = node1;
@@ -49,39 +49,39 @@ namespace A
 	/// <summary>
 	/// Triangle element with three edges.
 	/// </summary>
-	internal class ET
+	internal class TriangleElement
 	{
         public int dx;
         private double size = 0.0;
 
-		public MI[] dy = new MI[3];
+		public TriangleEdge[] dy = new TriangleEdge[3];
 
-		public ET(int triangleNumber, int node1, int node2, int node3, double prop1, double prop2,double prop3)
+		public TriangleElement(int triangleNumber, int node1, int node2, int node3, double prop1, double prop2,double prop3)
 		{
 			dx = triangleNumber;
 
 			// Edges run node1→node2→node3→node1, so all three edges follow the same winding.
-			dy[0] = new MI(this,node1,node2,prop1);
-			dy[1] = new MI(this,node2,node3,prop2);
-			dy[2] = new MI(this, node3,node1,prop3);
+			dy[0] = new TriangleEdge(this,node1,node2,prop1);
+			dy[1] = new TriangleEdge(this,node2,node3,prop2);
+			dy[2] = new TriangleEdge(this, node3,node1,prop3);
 			
 			// The size is the largest edge value. For example, values 1, 3 and 2 give a size of 3.
 			size = Math.Max(prop1,prop2);
 			size = Math.Max(size,prop3);
 		}
 
-		public ET(int triangleNumber, int node1, int node2, int node3, double prop1, double prop2, double prop3, double prop4)
+		public TriangleElement(int triangleNumber, int node1, int node2, int node3, double prop1, double prop2, double prop3, double prop4)
 		{
 			dx = triangleNumber;
-			dy[0] = new MI(this, node1, node2, prop1);
-			dy[1] = new MI(this, node2, node3, prop2);
-			dy[2] = new MI(this, node3, node1, prop3);
+			dy[0] = new TriangleEdge(this, node1, node2, prop1);
+			dy[1] = new TriangleEdge(this, node2, node3, prop2);
+			dy[2] = new TriangleEdge(this, node3, node1, prop3);
 
             // Volume, Area and ElementSize share one field, so this sets all three.
             M = prop4;
 		}
 
-		public int L(MI edge) 
+		public int L(TriangleEdge edge) 
 		{
 			for (int a= 0; a< dy.Length; a++) 
 			{

@@ -954,7 +954,7 @@ namespace DraraLio
       try
       {
         //erzeuge eine temporãre Liste der Elemente mit ihrem Template
-        List<ET> elements = new List<ET>();
+        List<TriangleElement> elements = new List<TriangleElement>();
         for (int i = 1; i <= eleTab.CntElements; i++)
         {
           int n1Pos = eleTab.ft(i);
@@ -963,22 +963,22 @@ namespace DraraLio
           FemVector hlp1 = coordtab.fr(n1Pos);
           FemVector hlp2 = coordtab.fr(n2Pos);
           FemVector hlp3 = coordtab.fr(n3Pos);
-          ET element = new ET(i, n1Pos, n2Pos, n3Pos, hlp1.DistanceTo(hlp2), hlp2.DistanceTo(hlp3), hlp3.DistanceTo(hlp1));
+          TriangleElement element = new TriangleElement(i, n1Pos, n2Pos, n3Pos, hlp1.DistanceTo(hlp2), hlp2.DistanceTo(hlp3), hlp3.DistanceTo(hlp1));
           elements.Add(element);
         }
         //bestimme die Nachbarbeziehungen
-        List<ET> elementsHelp1 = new List<ET>(elements);
-        foreach (ET et in elements)
+        List<TriangleElement> elementsHelp1 = new List<TriangleElement>(elements);
+        foreach (TriangleElement et in elements)
         {
-          foreach (ET etHlp in elementsHelp1)
+          foreach (TriangleElement etHlp in elementsHelp1)
           {
             // Two elements are neighbours when they share an edge in opposite directions. This
             // needs a consistent node orientation across the mesh.
             if (et.Equals(etHlp) == false)
             {
-              foreach (MI mi1 in et.dy)
+              foreach (TriangleEdge mi1 in et.dy)
               {
-                foreach (MI mi2 in etHlp.dy)
+                foreach (TriangleEdge mi2 in etHlp.dy)
                 {
                   if (mi1.L == mi2.M && mi1.M == mi2.L)
                   {
@@ -994,9 +994,9 @@ namespace DraraLio
           bool hlp = elementsHelp1.Remove(et);
         }
 
-        List<JI> IJTab = new List<JI>();
+        List<NodePair> IJTab = new List<NodePair>();
 
-        List<ET> lokalerand = new List<ET>(elements);//beinhaltet die Elemente der Randlinie
+        List<TriangleElement> lokalerand = new List<TriangleElement>(elements);//beinhaltet die Elemente der Randlinie
 
         int elementCount = elements.Count;
         int iteration = 0;
@@ -1027,7 +1027,7 @@ namespace DraraLio
         // A snapshot of the old coordinates, so nodes already overwritten are never read as a
         // source.
         hlpTab.L(coordtab);
-        foreach (JI itir in IJTab)
+        foreach (NodePair itir in IJTab)
         {
           if (itir.L != itir.M)
           {
@@ -1036,8 +1036,8 @@ namespace DraraLio
         }
         for (int i = 1; i <= eleTab.CntElements; i++)
         {
-          ET element = elements[i - 1];
-          // The ET edges already carry the new node numbers, because NumberBoundaryRow rewrote
+          TriangleElement element = elements[i - 1];
+          // The TriangleElement edges already carry the new node numbers, because NumberBoundaryRow rewrote
           // them.
           eleTab.L(i, element.dy[0].L, element.dy[1].L, element.dy[2].L);
         }
@@ -1048,8 +1048,8 @@ namespace DraraLio
           int k2 = boundaryTable.fn(i);
           // Boundary edges whose nodes are both mapped get their new numbers; the others keep
           // their old ones.
-          JI jk1 = FindMapping(k1, IJTab);
-          JI jk2 = FindMapping(k2, IJTab);
+          NodePair jk1 = FindMapping(k1, IJTab);
+          NodePair jk2 = FindMapping(k2, IJTab);
           if (jk1 != null && jk2 != null)
           {
             boundaryTable.T(i, jk1.M, jk2.M);
@@ -1069,21 +1069,21 @@ namespace DraraLio
     /// from neighbour to unvisited neighbour and numbers the nodes in the order they are first met.
     /// It returns the elements not reached.
     /// </summary>
-    private List<ET> NumberBoundaryRow(List<ET> border, List<JI> mapping)
+    private List<TriangleElement> NumberBoundaryRow(List<TriangleElement> border, List<NodePair> mapping)
     {
-      List<ET> remaining = new List<ET>(border);
+      List<TriangleElement> remaining = new List<TriangleElement>(border);
       FemVector start;
       FemVector end;
       double minX = Double.MaxValue;
       double minY = double.MaxValue;
       double tolerance = 0.000001;
       int newIndex = mapping.Count + 1;
-      ET first = null;
+      TriangleElement first = null;
       if (first == null)
       {
-        foreach (ET element in border)
+        foreach (TriangleElement element in border)
         {
-          foreach (MI edge in element.dy)
+          foreach (TriangleEdge edge in element.dy)
           {
             start = coordtab.fr(edge.L);
             end = coordtab.fr(edge.M);
@@ -1110,29 +1110,29 @@ namespace DraraLio
       }
       // With an empty border, first stays null and the walk below throws.
       remaining.Remove(first);
-      ET current = first;
+      TriangleElement current = first;
 
       do
       {
-        foreach (MI edge in current.dy)
+        foreach (TriangleEdge edge in current.dy)
         {
-          JI startMapping = FindMapping(edge.L, mapping);
+          NodePair startMapping = FindMapping(edge.L, mapping);
           if (startMapping == null)
           {
             newIndex = mapping.Count + 1;
-            mapping.Add(new JI(edge.L, newIndex));
-            // The ET edge is rewritten to the new number, so its old number is gone from here on.
+            mapping.Add(new NodePair(edge.L, newIndex));
+            // The TriangleElement edge is rewritten to the new number, so its old number is gone from here on.
             edge.L = newIndex;
           }
           else
           {
             edge.L = startMapping.M;
           }
-          JI endMapping = FindMapping(edge.M, mapping);
+          NodePair endMapping = FindMapping(edge.M, mapping);
           if (endMapping == null)
           {
             newIndex = mapping.Count + 1;
-            mapping.Add(new JI(edge.M, newIndex));
+            mapping.Add(new NodePair(edge.M, newIndex));
             edge.M = newIndex;
           }
           else
@@ -1140,8 +1140,8 @@ namespace DraraLio
             edge.M = endMapping.M;
           }
         }
-        ET nextHlp = null;
-        foreach (MI edge in current.dy)
+        TriangleElement nextHlp = null;
+        foreach (TriangleEdge edge in current.dy)
         {
           if (edge.dv != null)
           {
@@ -1160,11 +1160,11 @@ namespace DraraLio
       while (current != null);
       return remaining;
     }
-    private static ET FindNumberedElement(List<ET> elements, List<JI> mapping)
+    private static TriangleElement FindNumberedElement(List<TriangleElement> elements, List<NodePair> mapping)
     {
-      foreach (ET element in elements)
+      foreach (TriangleElement element in elements)
       {
-        foreach (MI edge in element.dy)
+        foreach (TriangleEdge edge in element.dy)
         {
           if (FindMapping(edge.L, mapping) != null)
           {
@@ -1174,15 +1174,15 @@ namespace DraraLio
       }
       return null;
     }
-    private static ET FindNearestNumberedElement(List<ET> elements, List<JI> mapping, int index)
+    private static TriangleElement FindNearestNumberedElement(List<TriangleElement> elements, List<NodePair> mapping, int index)
     {
-      ET nearest = null;
+      TriangleElement nearest = null;
       int minDistance = int.MaxValue;
-      foreach (ET element in elements)
+      foreach (TriangleElement element in elements)
       {
-        foreach (MI edge in element.dy)
+        foreach (TriangleEdge edge in element.dy)
         {
-          JI found = FindMapping(edge.L, mapping);
+          NodePair found = FindMapping(edge.L, mapping);
           if (found != null)
           {
             int distance = index - found.M;
@@ -1199,9 +1199,9 @@ namespace DraraLio
     /// <summary>
     /// Linear search by old index. Returns null when the node has no new number yet.
     /// </summary>
-    private static JI FindMapping(int oldIndex, List<JI> mapping)
+    private static NodePair FindMapping(int oldIndex, List<NodePair> mapping)
     {
-      foreach (JI entry in mapping)
+      foreach (NodePair entry in mapping)
       {
         if (oldIndex == entry.L)
         {
@@ -2503,14 +2503,14 @@ namespace DraraLio
     /// neighbour on that edge is already handled, the element is copied unsplit so that no node is
     /// left hanging on the shared edge. Otherwise both sides are split together.
     /// </summary>
-    private void RefineLongestEdge(HeatConduction2D source, ET element)
+    private void RefineLongestEdge(HeatConduction2D source, TriangleElement element)
     {
       int elementIndex = element.dx;
       if (elementIndex < 0)
       {
         return;
       }
-      MI longest = element.dy[0];
+      TriangleEdge longest = element.dy[0];
       double maxLength = element.dy[0].dw;
       for (int i = 1; i < 3; i++)
       {
@@ -2527,8 +2527,8 @@ namespace DraraLio
       }
       else
       {
-        MI neighbourEdge = longest.dv;
-        ET neighbour = neighbourEdge.du;
+        TriangleEdge neighbourEdge = longest.dv;
+        TriangleElement neighbour = neighbourEdge.du;
         if (neighbour.dx < 0)
         {
           this.CopyElement(source, element.dx);
@@ -2568,7 +2568,7 @@ namespace DraraLio
         this.AddBoundary(boundary31, source, this.eleTab.P(newElement), this.eleTab.ft(newElement));
       }
     }
-    private void SplitEdge(HeatConduction2D source, int elementIndex, ET element, MI edge)
+    private void SplitEdge(HeatConduction2D source, int elementIndex, TriangleElement element, TriangleEdge edge)
     {
       // The edge after the longest one ends at the corner opposite it.
       int next = (element.L(edge) + 1) % 3;
@@ -2761,7 +2761,7 @@ namespace DraraLio
 
       double minValue = 1e+300;
       double maxValue = -1e+300;
-      List<ET> elements = new List<ET>();
+      List<TriangleElement> elements = new List<TriangleElement>();
       for (int i = 1; i <= source.eleTab.CntElements; i++)
       {
         int n1Pos = source.eleTab.ft(i);
@@ -2773,7 +2773,7 @@ namespace DraraLio
         double diff = (double)source.eleTab.fv(i);
         minValue = Math.Min(minValue, diff);
         maxValue = Math.Max(maxValue, diff);
-        ET element = new ET(i, n1Pos, n2Pos, n3Pos, hlp1.DistanceTo(hlp2), hlp2.DistanceTo(hlp3), hlp3.DistanceTo(hlp1), diff);
+        TriangleElement element = new TriangleElement(i, n1Pos, n2Pos, n3Pos, hlp1.DistanceTo(hlp2), hlp2.DistanceTo(hlp3), hlp3.DistanceTo(hlp1), diff);
         elements.Add(element);
       }
       double range = maxValue - minValue;
@@ -2795,23 +2795,23 @@ namespace DraraLio
           for (j = i - gap; j >= 0 && elements[j].M < elements[j + gap].M - 1e-6; j -= gap)
           {
             int other = j + gap;
-            ET swap = elements[j];
+            TriangleElement swap = elements[j];
             elements[j] = elements[other];
             elements[other] = swap;
           }
         }
         gap = gap / 2;
       }
-      List<ET> remaining = new List<ET>(elements);
-      foreach (ET element in elements)
+      List<TriangleElement> remaining = new List<TriangleElement>(elements);
+      foreach (TriangleElement element in elements)
       {
-        foreach (ET other in remaining)
+        foreach (TriangleElement other in remaining)
         {
           if (element.Equals(other) == false)
           {
-            foreach (MI edge in element.dy)
+            foreach (TriangleEdge edge in element.dy)
             {
-              foreach (MI otherEdge in other.dy)
+              foreach (TriangleEdge otherEdge in other.dy)
               {
                 if (edge.L == otherEdge.M && edge.M == otherEdge.L)
                 {
@@ -2825,7 +2825,7 @@ namespace DraraLio
         bool removed = remaining.Remove(element);
       }
       int refined = 0;
-      foreach (ET element in elements)
+      foreach (TriangleElement element in elements)
       {
         if (element.M < limit)
         {
@@ -2879,7 +2879,7 @@ namespace DraraLio
 
       double minValue = 1e+300;
       double maxValue = -1e+300;
-      List<ET> elements = new List<ET>();
+      List<TriangleElement> elements = new List<TriangleElement>();
       for (int i = 1; i <= source.eleTab.CntElements; i++)
       {
         int n1Pos = source.eleTab.ft(i);
@@ -2891,7 +2891,7 @@ namespace DraraLio
         double diff = (double)source.eleTab.fv(i);
         minValue = Math.Min(minValue, diff);
         maxValue = Math.Max(maxValue, diff);
-        ET element = new ET(i, n1Pos, n2Pos, n3Pos, hlp1.DistanceTo(hlp2), hlp2.DistanceTo(hlp3), hlp3.DistanceTo(hlp1), diff);
+        TriangleElement element = new TriangleElement(i, n1Pos, n2Pos, n3Pos, hlp1.DistanceTo(hlp2), hlp2.DistanceTo(hlp3), hlp3.DistanceTo(hlp1), diff);
         elements.Add(element);
       }
       double range = maxValue - minValue;
@@ -2911,23 +2911,23 @@ namespace DraraLio
           for (j = i - gap; j >= 0 && elements[j].P < elements[j + gap].P - 1e-6; j -= gap)
           {
             int other = j + gap;
-            ET swap = elements[j];
+            TriangleElement swap = elements[j];
             elements[j] = elements[other];
             elements[other] = swap;
           }
         }
         gap = gap / 2;
       }
-      List<ET> remaining = new List<ET>(elements);
-      foreach (ET element in elements)
+      List<TriangleElement> remaining = new List<TriangleElement>(elements);
+      foreach (TriangleElement element in elements)
       {
-        foreach (ET other in remaining)
+        foreach (TriangleElement other in remaining)
         {
           if (element.Equals(other) == false)
           {
-            foreach (MI edge in element.dy)
+            foreach (TriangleEdge edge in element.dy)
             {
-              foreach (MI otherEdge in other.dy)
+              foreach (TriangleEdge otherEdge in other.dy)
               {
                 if (edge.L == otherEdge.M && edge.M == otherEdge.L)
                 {
@@ -2941,7 +2941,7 @@ namespace DraraLio
         bool removed = remaining.Remove(element);
       }
       int refined = 0;
-      foreach (ET element in elements)
+      foreach (TriangleElement element in elements)
       {
         if (element.P < limit)
         {
@@ -2995,7 +2995,7 @@ namespace DraraLio
         this.coordtab.L(i, source.coordtab.fq(i), source.coordtab.M(i));
       }
 
-      List<ET> elements = new List<ET>();
+      List<TriangleElement> elements = new List<TriangleElement>();
       for (int i = 1; i <= source.eleTab.CntElements; i++)
       {
         int n1Pos = source.eleTab.ft(i);
@@ -3004,7 +3004,7 @@ namespace DraraLio
         FemVector hlp1 = source.coordtab.fr(n1Pos);
         FemVector hlp2 = source.coordtab.fr(n2Pos);
         FemVector hlp3 = source.coordtab.fr(n3Pos);
-        ET element = new ET(i, n1Pos, n2Pos, n3Pos, hlp1.DistanceTo(hlp2), hlp2.DistanceTo(hlp3), hlp3.DistanceTo(hlp1));
+        TriangleElement element = new TriangleElement(i, n1Pos, n2Pos, n3Pos, hlp1.DistanceTo(hlp2), hlp2.DistanceTo(hlp3), hlp3.DistanceTo(hlp1));
         elements.Add(element);
       }
       int count = elements.Count;
@@ -3017,23 +3017,23 @@ namespace DraraLio
           for (j = i - gap; j >= 0 && elements[j].h_ < elements[j + gap].h_ - 1e-6; j -= gap)
           {
             int other = j + gap;
-            ET swap = elements[j];
+            TriangleElement swap = elements[j];
             elements[j] = elements[other];
             elements[other] = swap;
           }
         }
         gap = gap / 2;
       }
-      List<ET> remaining = new List<ET>(elements);
-      foreach (ET element in elements)
+      List<TriangleElement> remaining = new List<TriangleElement>(elements);
+      foreach (TriangleElement element in elements)
       {
-        foreach (ET other in remaining)
+        foreach (TriangleElement other in remaining)
         {
           if (element.Equals(other) == false)
           {
-            foreach (MI edge in element.dy)
+            foreach (TriangleEdge edge in element.dy)
             {
-              foreach (MI otherEdge in other.dy)
+              foreach (TriangleEdge otherEdge in other.dy)
               {
                 if (edge.L == otherEdge.M && edge.M == otherEdge.L)
                 {
@@ -3047,7 +3047,7 @@ namespace DraraLio
         bool removed = remaining.Remove(element);
       }
       int refined = 0;
-      foreach (ET element in elements)
+      foreach (TriangleElement element in elements)
       {
         this.RefineLongestEdge(source, element);
         refined++;
