@@ -316,7 +316,7 @@ public class DoubleList : IdoubleList, IdoubleCollection, IList, ICollection, IE
             throw new ArgumentNullException(nameof(collection));
         // The wrapper shares Data with the source, so it reflects later changes to the source
         // while rejecting changes made through itself.
-        return new MD(collection._data);
+        return new ReadOnlyDoubleList(collection._data);
     }
 
     /// Removes the first occurrence of a specific object from the DoubleList.
@@ -615,7 +615,7 @@ public class DoubleList : IdoubleList, IdoubleCollection, IList, ICollection, IE
 
 
     /// Read-only implementation of the DoubleList class.
-    private sealed class MD(Data data) : DoubleList(data)
+    private sealed class ReadOnlyDoubleList(Data data) : DoubleList(data)
     {
         public override int Capacity
         {
@@ -652,7 +652,7 @@ public class DoubleList : IdoubleList, IdoubleCollection, IList, ICollection, IE
         {
             // The clone gets its own Data, so it does not follow later changes to the source as
             // this wrapper does.
-            return new MD(((DoubleList)base.Clone())._data);
+            return new ReadOnlyDoubleList(((DoubleList)base.Clone())._data);
         }
 
         public override void Insert(int index, double value)
