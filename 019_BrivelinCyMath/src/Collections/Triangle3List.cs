@@ -619,7 +619,7 @@ namespace Brivelin.CyMath.Collections {
             // The wrapper shares the same Data instance as the source list. Writes made through
             // the original list are therefore visible through the read-only view, and the two
             // share SyncRoot.
-            return new VD(collection._data);
+            return new ReadOnlyTriangle3List(collection._data);
         }
 
         /// <summary>
@@ -1147,19 +1147,19 @@ namespace Brivelin.CyMath.Collections {
 
         #endregion
 
-        #region VD
+        #region ReadOnlyTriangle3List
 
         /// <summary>
         /// Provides a read-only view of the Triangle3List.
         /// Functions, Properties and Indexer are passed through to the original Triangle3List,
         /// while all write methods are overridden to throw a NotSupportedException.
         /// </summary>
-        private sealed class VD: Triangle3List {
+        private sealed class ReadOnlyTriangle3List: Triangle3List {
             /// <summary>
-            /// Initializes a new instance of the VD class based on existing data.
+            /// Initializes a new instance of the ReadOnlyTriangle3List class based on existing data.
             /// </summary>
             /// <param name="data">The data. This can be the same instance that the read-write variant has.</param>
-            public VD(Data data): base(data) {
+            public ReadOnlyTriangle3List(Data data): base(data) {
             }
 
             /// <summary>
@@ -1246,7 +1246,7 @@ namespace Brivelin.CyMath.Collections {
             public override object Clone() {
                 // base.Clone builds a separate writable list, and this wraps its Data. The
                 // resulting read-only clone shares no storage with this view.
-                return new VD(((Triangle3List) base.Clone())._data);
+                return new ReadOnlyTriangle3List(((Triangle3List) base.Clone())._data);
             }
 
             public override void Insert(int index, Triangle3 value) {
