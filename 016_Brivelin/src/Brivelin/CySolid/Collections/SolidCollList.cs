@@ -23,7 +23,7 @@ namespace Brivelin.CySolid.Collections
 
 			// The read-only view wraps the same Data instance instead of a copy, so later changes
 			// made through the source list show through the view.
-			return new FW(collection._data);
+			return new ReadOnlySolidCollList(collection._data);
 		}
 
 		#endregion
@@ -144,19 +144,19 @@ namespace Brivelin.CySolid.Collections
 
 		#endregion
 
-		#region Private FW Subclass
+		#region Private ReadOnlySolidCollList Subclass
 
 		/// <summary>
 		/// Read-only wrapper over a shared Data. Every member that would change count, order,
 		/// items, capacity or IsUnique throws NotSupportedException; reads go to the base
 		/// implementation.
 		/// </summary>
-		private sealed class FW : SolidCollList
+		private sealed class ReadOnlySolidCollList : SolidCollList
 		{
 			//-------------------
 			#region ctor
 
-			public FW(Data list) : base(list)
+			public ReadOnlySolidCollList(Data list) : base(list)
 			{
 			}
 
@@ -189,7 +189,7 @@ namespace Brivelin.CySolid.Collections
 			/// base.Clone makes an independent copy, and that copy's data is wrapped again, so
 			/// cloning a read-only view gives a read-only list that no longer follows the source.
 			/// </summary>
-			public override object Clone(){return new FW(((SolidCollList) base.Clone())._data);}
+			public override object Clone(){return new ReadOnlySolidCollList(((SolidCollList) base.Clone())._data);}
 			public override void Insert(int index, Solid value) {throw new NotSupportedException( "The collection is a read-only collection.");}
 			public override void RemoveAt(int index) {throw new NotSupportedException( "The collection is a read-only collection.");}
 			public override void RemoveRange(int index, int count) {throw new NotSupportedException( "The collection is a read-only collection.");}
