@@ -509,7 +509,7 @@ namespace Brivelin.MeltaBex.Collections
 				throw new BaseArgumentNullException("collection"); // ReadOnly()
 			} // if
 			// The wrapper and collection share one Data instance; nothing is copied.
-			return new IO(collection._data);
+			return new ReadOnlyTextureList(collection._data);
 		} // ReadOnly()
 
 		/// <summary> Removes the first occurrence of a specific object from the TextureList.</summary>
@@ -1002,16 +1002,16 @@ namespace Brivelin.MeltaBex.Collections
 
 		#endregion // class Enumerator
 
-		#region class IO
+		#region class ReadOnlyTextureList
 
 		/// <summary>
 		/// A read-only view over the same Data as the wrapped list. Changes made through the
 		/// wrapped list stay visible here, and every mutating member throws NotSupportedException.
 		/// </summary>
-		private sealed class IO : TextureList
+		private sealed class ReadOnlyTextureList : TextureList
 		{
 		    #region Собственно методы 
-			public IO(Data data) : base(data) {} // .ctor
+			public ReadOnlyTextureList(Data data) : base(data) {} // .ctor
 
 			public override bool IsFixedSize
 			{
@@ -1065,7 +1065,7 @@ namespace Brivelin.MeltaBex.Collections
 			{
 				// The clone is a read-only view over a new copy of the data, not over the original
 				// list's data.
-				return new IO(((TextureList)base.Clone())._data);
+				return new ReadOnlyTextureList(((TextureList)base.Clone())._data);
 			} // Clone()
 
 			public override void Insert(int index, ITexture value)
@@ -1114,8 +1114,8 @@ namespace Brivelin.MeltaBex.Collections
 			} // TrimToSize()
 
 			#endregion
-		} // class IO
+		} // class ReadOnlyTextureList
 
-		#endregion // class IO
+		#endregion // class ReadOnlyTextureList
 	} // class TextureList
 } // namespace Brivelin.MeltaBex.Collections
