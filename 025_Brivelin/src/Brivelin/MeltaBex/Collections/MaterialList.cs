@@ -436,7 +436,7 @@ namespace Brivelin.MeltaBex.Collections
                 throw new BaseArgumentNullException(Resources.S243875_collection);
             // The view wraps this collection's Data rather than a copy, so it reflects later
             // changes made through the source.
-            return new WO(collection._data);
+            return new ReadOnlyMaterialList(collection._data);
         }
 
         public void Remove(IMaterial value)
@@ -687,20 +687,20 @@ namespace Brivelin.MeltaBex.Collections
 
         #endregion Private helpers
 
-        #region Default WO list
+        #region Default ReadOnlyMaterialList list
 
         /**
          * The implementation of the default read-only material list 
          * Decorator pattern: same as Collection.ReadOnly
          */
  
-        private sealed class WO : MaterialList
+        private sealed class ReadOnlyMaterialList : MaterialList
         {
             /// <summary>
             /// Shares the given Data with no copy, so reads reflect the wrapped list's current
             /// contents.
             /// </summary>
-            public WO(Data data) : base(data)
+            public ReadOnlyMaterialList(Data data) : base(data)
             {
             }
 
@@ -734,7 +734,7 @@ namespace Brivelin.MeltaBex.Collections
             {
                 // Wraps the Data of a fresh shallow clone, so the result is read-only and
                 // independent of the source list.
-                return new WO(((MaterialList) base.Clone())._data);
+                return new ReadOnlyMaterialList(((MaterialList) base.Clone())._data);
             }
 
             public override bool IsFixedSize
@@ -805,7 +805,7 @@ namespace Brivelin.MeltaBex.Collections
             }
         }
 
-        #endregion Default WO list
+        #endregion Default ReadOnlyMaterialList list
 
         #region Enumerator
 
