@@ -545,7 +545,7 @@ namespace Brivelin.MeltaBex.Collections
 			}
 
 			// The wrapper receives the same Data object rather than a copy.
-			return new XO( collection._data );
+			return new ReadOnlySceneNodeFactoryList( collection._data );
 		}
 
 		/// <summary>
@@ -1034,10 +1034,10 @@ namespace Brivelin.MeltaBex.Collections
 		/// the original list remain visible here, and every mutating member throws
 		/// NotSupportedException.
 		/// </summary>
-		private sealed class XO :
+		private sealed class ReadOnlySceneNodeFactoryList :
 			SceneNodeFactoryList
 		{
-			public XO(Data data) : base( data )
+			public ReadOnlySceneNodeFactoryList(Data data) : base( data )
 			{
 			}
 
@@ -1120,7 +1120,7 @@ namespace Brivelin.MeltaBex.Collections
 			public override Object Clone()
 			{
 				var data = ((SceneNodeFactoryList)base.Clone())._data;
-				return new XO( data );
+				return new ReadOnlySceneNodeFactoryList( data );
 			}
 
 			public override void Insert(int index, ISceneNodeFactory value)
