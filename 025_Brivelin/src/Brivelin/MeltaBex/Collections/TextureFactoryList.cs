@@ -16,7 +16,7 @@ namespace Brivelin.MeltaBex.Collections {
 		private readonly Data _data;
 
 		/// <summary>
-		/// Shares the given holder without copying it; EO wrappers depend on this.
+		/// Shares the given holder without copying it; ReadOnlyTextureFactoryList wrappers depend on this.
 		/// </summary>
 		private TextureFactoryList(Data data) {
 			this._data = data;
@@ -347,7 +347,7 @@ namespace Brivelin.MeltaBex.Collections {
 
 	        // The wrapper shares the same Data, so it reflects every later change made through the
 	        // original list.
-	        return new EO(collection._data);
+	        return new ReadOnlyTextureFactoryList(collection._data);
 		}
 
 		public void Remove(ITextureFactory value) {
@@ -650,8 +650,8 @@ namespace Brivelin.MeltaBex.Collections {
 		/// Read-only view: every mutating member throws NotSupportedException, and reads go to the
 		/// shared Data.
 		/// </summary>
-		private sealed class EO : TextureFactoryList {
-			public EO(Data data) : base(data) {}
+		private sealed class ReadOnlyTextureFactoryList : TextureFactoryList {
+			public ReadOnlyTextureFactoryList(Data data) : base(data) {}
 
 			public override int Capacity {
 				get {
@@ -713,7 +713,7 @@ namespace Brivelin.MeltaBex.Collections {
 
 			public override Object Clone() {
 				// The copy gets its own Data, so it no longer follows changes to the source list.
-				return new EO((Data)((TextureFactoryList)base.Clone())._data);
+				return new ReadOnlyTextureFactoryList((Data)((TextureFactoryList)base.Clone())._data);
 			}
 
 			public override void Insert(int index, ITextureFactory value) {
