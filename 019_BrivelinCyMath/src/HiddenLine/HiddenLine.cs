@@ -6,15 +6,6 @@ using Brivelin.PrilaZo;
 using A;
 using Brivelin.CyMath.HiddenLine.Internal;
 using DoubleList = Brivelin.CyMath.Collections.DoubleList;
-using XQ = Brivelin.CyMath.HiddenLine.Internal.IndexedValue;
-using LU = Brivelin.CyMath.HiddenLine.Internal.VertexIndex;
-using SQ = Brivelin.CyMath.HiddenLine.Internal.Face;
-using ZU = Brivelin.CyMath.HiddenLine.Internal.FaceBounds;
-using NQ = Brivelin.CyMath.HiddenLine.Internal.Segment3;
-using FQ = Brivelin.CyMath.HiddenLine.Internal.FaceList;
-using MU = Brivelin.CyMath.HiddenLine.Internal.VisSegList;
-using PU = Brivelin.CyMath.HiddenLine.Internal.VisSegGroupList;
-using JU = Brivelin.CyMath.HiddenLine.Internal.VisSeg;
 
 namespace Brivelin.CyMath.HiddenLine
 {
@@ -56,17 +47,17 @@ namespace Brivelin.CyMath.HiddenLine
 
 		private int vertexCount;
 
-		private ZU activeFaces;
+		private FaceBounds activeFaces;
 
-		private ZU newFaces;
+		private FaceBounds newFaces;
 
 		private int newFaceCount;
 
 		private int activeFaceCount;
 
-		private NQ activeSegments;
+		private Segment3 activeSegments;
 
-		private NQ newSegments;
+		private Segment3 newSegments;
 
 		private int newSegmentCount;
 
@@ -80,11 +71,11 @@ namespace Brivelin.CyMath.HiddenLine
 
 		internal DoubleList bj = new DoubleList(10);
 
-		internal FQ bk = new FQ(10);
+		internal FaceList bk = new FaceList(10);
 
 		internal Vector3List bl = new Vector3List(10);
 
-		internal MU bm = new MU(10);
+		internal VisSegList bm = new VisSegList(10);
 
 		internal double br;
 
@@ -204,11 +195,11 @@ namespace Brivelin.CyMath.HiddenLine
 				int gap = 0;
 				int j = 0;
 				int i = 0;
-				XQ swap = new XQ(0, 0.0);
-				XQ[] items = new XQ[count];
+				IndexedValue swap = new IndexedValue(0, 0.0);
+				IndexedValue[] items = new IndexedValue[count];
 				for (i = 0; i < count; i++)
 				{
-					items[i] = new XQ(i, values[i]);
+					items[i] = new IndexedValue(i, values[i]);
 				}
 				for (gap = count / 2; gap > 0; gap /= 2)
 				{
@@ -274,7 +265,7 @@ namespace Brivelin.CyMath.HiddenLine
 				case Util.AxisType.XAxis:
 					for (i = 0; i < faceCount; i++)
 					{
-						SQ face = bk[i];
+						Face face = bk[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
 							face.cl[j].X = indexMap[face.cl[j].X];
@@ -285,7 +276,7 @@ namespace Brivelin.CyMath.HiddenLine
 				case Util.AxisType.YAxis:
 					for (i = 0; i < faceCount; i++)
 					{
-						SQ face = bk[i];
+						Face face = bk[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
 							face.cl[j].Y = indexMap[face.cl[j].Y];
@@ -296,7 +287,7 @@ namespace Brivelin.CyMath.HiddenLine
 				case Util.AxisType.ZAxis:
 					for (i = 0; i < faceCount; i++)
 					{
-						SQ face = bk[i];
+						Face face = bk[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
 							face.cl[j].Z = indexMap[face.cl[j].Z];
@@ -319,7 +310,7 @@ namespace Brivelin.CyMath.HiddenLine
 				case Util.AxisType.XAxis:
 					for (i = 0; i < faceCount; i++)
 					{
-						SQ face = bk[i];
+						Face face = bk[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
 							face.cl[j].X = used[face.cl[j].X];
@@ -329,7 +320,7 @@ namespace Brivelin.CyMath.HiddenLine
 				case Util.AxisType.YAxis:
 					for (i = 0; i < faceCount; i++)
 					{
-						SQ face = bk[i];
+						Face face = bk[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
 							face.cl[j].Y = used[face.cl[j].Y];
@@ -339,7 +330,7 @@ namespace Brivelin.CyMath.HiddenLine
 				case Util.AxisType.ZAxis:
 					for (i = 0; i < faceCount; i++)
 					{
-						SQ face = bk[i];
+						Face face = bk[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
 							face.cl[j].Z = used[face.cl[j].Z];
@@ -371,27 +362,27 @@ namespace Brivelin.CyMath.HiddenLine
 				int start = 0;
 				int flags = 0;
 				int faceIndex = 0;
-				LU[] corners = new LU[4];
-				LU lowest = new LU(0);
+				VertexIndex[] corners = new VertexIndex[4];
+				VertexIndex lowest = new VertexIndex(0);
 				for (faceIndex = 0; faceIndex < bk.Count; faceIndex++)
 				{
-					SQ face = bk[faceIndex];
+					Face face = bk[faceIndex];
 					for (i = 0; i < face.cl.Length; i++)
 					{
-						corners[i] = new LU(face.cl[i]);
+						corners[i] = new VertexIndex(face.cl[i]);
 					}
 					start = 0;
-					LU.Copy(lowest, corners[0]);
+					VertexIndex.Copy(lowest, corners[0]);
 					for (i = 1; i < face.cl.Length; i++)
 					{
 						if (corners[i].X < lowest.X)
 						{
-							LU.Copy(lowest, corners[i]);
+							VertexIndex.Copy(lowest, corners[i]);
 							start = i;
 						}
 						else if (corners[i].X == lowest.X && corners[i].Y < lowest.Y)
 						{
-							LU.Copy(lowest, corners[i]);
+							VertexIndex.Copy(lowest, corners[i]);
 							start = i;
 						}
 					}
@@ -403,7 +394,7 @@ namespace Brivelin.CyMath.HiddenLine
 					for (i = 0; i < face.cl.Length; i++)
 					{
 						int source = (i + start) % face.cl.Length;
-						LU.Copy(face.cl[i], corners[source]);
+						VertexIndex.Copy(face.cl[i], corners[source]);
 						if ((edgeMasks[source] & face.Index) != 0)
 						{
 							flags += 1 << i;
@@ -430,22 +421,22 @@ namespace Brivelin.CyMath.HiddenLine
 				int start = 0;
 				int flags = 0;
 				int faceIndex = 0;
-				LU[] corners = new LU[4];
-				LU lowest = new LU(0);
+				VertexIndex[] corners = new VertexIndex[4];
+				VertexIndex lowest = new VertexIndex(0);
 				for (faceIndex = first; faceIndex < end; faceIndex++)
 				{
-					SQ face = bk[faceIndex];
+					Face face = bk[faceIndex];
 					for (i = 0; i < face.cl.Length; i++)
 					{
-						corners[i] = new LU(face.cl[i]);
+						corners[i] = new VertexIndex(face.cl[i]);
 					}
 					start = 0;
-					LU.Copy(lowest, corners[0]);
+					VertexIndex.Copy(lowest, corners[0]);
 					for (i = 1; i < face.cl.Length; i++)
 					{
 						if (corners[i].Z < lowest.Z)
 						{
-							LU.Copy(lowest, corners[i]);
+							VertexIndex.Copy(lowest, corners[i]);
 							start = i;
 						}
 					}
@@ -457,7 +448,7 @@ namespace Brivelin.CyMath.HiddenLine
 					for (i = 0; i < face.cl.Length; i++)
 					{
 						int source = (i + start) % face.cl.Length;
-						LU.Copy(face.cl[i], corners[source]);
+						VertexIndex.Copy(face.cl[i], corners[source]);
 						if ((edgeMasks[source] & face.Index) != 0)
 						{
 							flags += 1 << i;
@@ -486,7 +477,7 @@ namespace Brivelin.CyMath.HiddenLine
 				int j = 0;
 				int i = 0;
 				int currentX = 0;
-				SQ swap = default(SQ);
+				Face swap = default(Face);
 				IntegerList groupStarts = new IntegerList(10);
 				for (gap = bk.Count / 2; gap > 0; gap /= 2)
 				{
@@ -494,9 +485,9 @@ namespace Brivelin.CyMath.HiddenLine
 					{
 						for (j = i - gap; j >= 0 && bk[j].cl[0].X > bk[j + gap].cl[0].X; j -= gap)
 						{
-							swap = new SQ(bk[j]);
-							SQ.Copy(bk[j], bk[j + gap]);
-							SQ.Copy(bk[j + gap], swap);
+							swap = new Face(bk[j]);
+							Face.Copy(bk[j], bk[j + gap]);
+							Face.Copy(bk[j + gap], swap);
 						}
 					}
 				}
@@ -504,7 +495,7 @@ namespace Brivelin.CyMath.HiddenLine
 				currentX = bk[0].cl[0].X;
 				for (i = 0; i < bk.Count; i++)
 				{
-					SQ face = bk[i];
+					Face face = bk[i];
 					if (face.cl[0].X > currentX)
 					{
 						currentX = face.cl[0].X;
@@ -538,9 +529,9 @@ namespace Brivelin.CyMath.HiddenLine
 					{
 						for (int j = i - gap + first; j >= first && bk[j].cl[0].Z > bk[j + gap].cl[0].Z; j -= gap)
 						{
-							SQ swap = new SQ(bk[j]);
-							SQ.Copy(bk[j], bk[j + gap]);
-							SQ.Copy(bk[j + gap], swap);
+							Face swap = new Face(bk[j]);
+							Face.Copy(bk[j], bk[j + gap]);
+							Face.Copy(bk[j + gap], swap);
 						}
 					}
 				}
@@ -573,14 +564,14 @@ namespace Brivelin.CyMath.HiddenLine
 			return true;
 		}
 
-		internal Vector3 L(LU vertex)
+		internal Vector3 L(VertexIndex vertex)
 		{
 			return new Vector3(bh[vertex.X], bi[vertex.Y], bj[vertex.Z]);
 		}
 
-		private bool AddSegment(LU start, LU end, int faceIndex, int directionIndex)
+		private bool AddSegment(VertexIndex start, VertexIndex end, int faceIndex, int directionIndex)
 		{
-			newSegments = new NQ
+			newSegments = new Segment3
 			{
 				ce = ((newSegments != null) ? newSegments : null),
 				Index = faceIndex,
@@ -592,9 +583,9 @@ namespace Brivelin.CyMath.HiddenLine
 			return true;
 		}
 
-		private NQ CreateSegment(Vector3 start, Vector3 end, NQ source)
+		private Segment3 CreateSegment(Vector3 start, Vector3 end, Segment3 source)
 		{
-			NQ segment = new NQ
+			Segment3 segment = new Segment3
 			{
 				ce = null,
 				Index = source.Index,
@@ -610,11 +601,11 @@ namespace Brivelin.CyMath.HiddenLine
 		{
 			try
 			{
-				ZU last = (newFaces = new ZU(this, first));
-				ZU next = null;
+				FaceBounds last = (newFaces = new FaceBounds(this, first));
+				FaceBounds next = null;
 				for (int i = first + 1; i < end; i++)
 				{
-					next = (last.ct = new ZU(this, i));
+					next = (last.ct = new FaceBounds(this, i));
 					last = next;
 				}
 				return true;
@@ -626,7 +617,7 @@ namespace Brivelin.CyMath.HiddenLine
 			}
 		}
 
-		private void RemoveFace(ref ZU head, ref ZU current, ref ZU previous)
+		private void RemoveFace(ref FaceBounds head, ref FaceBounds current, ref FaceBounds previous)
 		{
 			if (current.Equals(head))
 			{
@@ -721,7 +712,7 @@ namespace Brivelin.CyMath.HiddenLine
 		/// where the ends fall, this shortens the segment, replaces it, marks it for removal with
 		/// Index = -1, or splits it and links the new tail after it.
 		/// </summary>
-		private bool ClipSegment(bool startBehind, bool endBehind, Vector3 enter, Vector3 exit, SQ face, ref NQ segment, out int added)
+		private bool ClipSegment(bool startBehind, bool endBehind, Vector3 enter, Vector3 exit, Face face, ref Segment3 segment, out int added)
 		{
 			added = 0;
 			double lower = 0.0;
@@ -786,12 +777,12 @@ namespace Brivelin.CyMath.HiddenLine
 					if (!SamePoint(end, pierce))
 					{
 						added = 1;
-						NQ rest = CreateSegment(pierce, end, segment);
+						Segment3 rest = CreateSegment(pierce, end, segment);
 						if (rest == null)
 						{
 							return false;
 						}
-						NQ following = segment.ce;
+						Segment3 following = segment.ce;
 						segment.ce = rest;
 						rest.ce = following;
 						segment.UpdateBounds();
@@ -867,12 +858,12 @@ namespace Brivelin.CyMath.HiddenLine
 			if (!SamePoint(end, second))
 			{
 				added = 1;
-				NQ tail = CreateSegment(second, end, segment);
+				Segment3 tail = CreateSegment(second, end, segment);
 				if (tail == null)
 				{
 					return false;
 				}
-				NQ followingTail = segment.ce;
+				Segment3 followingTail = segment.ce;
 				segment.ce = tail;
 				tail.ce = followingTail;
 			}
@@ -883,15 +874,15 @@ namespace Brivelin.CyMath.HiddenLine
 		/// Bounding boxes are compared first, widened by br, so a segment and face that are far
 		/// apart cost nothing.
 		/// </summary>
-		private bool ClipSegmentByFace(bool startBehind, bool endBehind, ZU face, ref NQ segment, ref int added)
+		private bool ClipSegmentByFace(bool startBehind, bool endBehind, FaceBounds face, ref Segment3 segment, ref int added)
 		{
-			NQ current = segment;
+			Segment3 current = segment;
 			if (current.Max.x < face.Min.x - br || current.Min.x > face.Max.x + br || current.Max.y < face.Min.y - br || current.Min.y > face.Max.y + br)
 			{
 				return true;
 			}
 			Vector3 start = new Vector3(current.Start);
-			SQ polygon = bk[face.FaceIndex];
+			Face polygon = bk[face.FaceIndex];
 			int edgeCount = polygon.cl.Length;
 			int hits = 0;
 			Vector3 intersection = null;
@@ -955,7 +946,7 @@ namespace Brivelin.CyMath.HiddenLine
 			return true;
 		}
 
-		private void RemoveSegment(ref NQ head, ref NQ current, ref NQ previous)
+		private void RemoveSegment(ref Segment3 head, ref Segment3 current, ref Segment3 previous)
 		{
 			if (current.Equals(head))
 			{
@@ -974,7 +965,7 @@ namespace Brivelin.CyMath.HiddenLine
 		/// belongs to the face itself, or when its largest z does not exceed the face's smallest z.
 		/// The 100000 guards stop a corrupted list from looping forever.
 		/// </summary>
-		private bool ClipSegments(ZU faces, ref NQ segments)
+		private bool ClipSegments(FaceBounds faces, ref Segment3 segments)
 		{
 			if (faces == null || segments == null)
 			{
@@ -982,9 +973,9 @@ namespace Brivelin.CyMath.HiddenLine
 			}
 			int added = 0;
 			int segmentCount = 0;
-			ZU face = faces;
-			NQ previous = null;
-			NQ current = null;
+			FaceBounds face = faces;
+			Segment3 previous = null;
+			Segment3 current = null;
 			int faceGuard = 0;
 			while (face != null)
 			{
@@ -1012,7 +1003,7 @@ namespace Brivelin.CyMath.HiddenLine
 						continue;
 					}
 					added = 0;
-					SQ polygon = bk[faceIndex];
+					Face polygon = bk[faceIndex];
 					double startDepth = current.Start.z - polygon.Plane.ZCoordinate(current.Start);
 					double endDepth = current.End.z - polygon.Plane.ZCoordinate(current.End);
 					// When both ends are below the plane by less than bu, the face is not tested
@@ -1066,13 +1057,13 @@ namespace Brivelin.CyMath.HiddenLine
 		/// </summary>
 		private bool CollectNewSegments()
 		{
-			ZU face = newFaces;
-			ZU previous = null;
+			FaceBounds face = newFaces;
+			FaceBounds previous = null;
 			newSegments = null;
 			newSegmentCount = 0;
 			while (face != null)
 			{
-				SQ polygon = bk[face.FaceIndex];
+				Face polygon = bk[face.FaceIndex];
 				for (int i = 0; i < polygon.cl.Length; i++)
 				{
 					if ((edgeMasks[i] & polygon.Index) == 0)
@@ -1080,8 +1071,8 @@ namespace Brivelin.CyMath.HiddenLine
 						continue;
 					}
 					int next = (i + 1) % polygon.cl.Length;
-					LU edgeStart = polygon.cl[i];
-					LU edgeEnd = polygon.cl[next];
+					VertexIndex edgeStart = polygon.cl[i];
+					VertexIndex edgeEnd = polygon.cl[next];
 					if (edgeStart.X != edgeEnd.X || edgeStart.Y != edgeEnd.Y)
 					{
 						if (!AddSegment(edgeStart, edgeEnd, face.FaceIndex, face.EdgeIndices[i]))
@@ -1107,10 +1098,10 @@ namespace Brivelin.CyMath.HiddenLine
 			return ClipSegments(newFaces, ref newSegments);
 		}
 
-		private bool EmitSegment(NQ segment)
+		private bool EmitSegment(Segment3 segment)
 		{
-			SQ face = bk[segment.Index];
-			bm.AddItem(new JU(segment, face.Tag));
+			Face face = bk[segment.Index];
+			bm.AddItem(new VisSeg(segment, face.Tag));
 			return true;
 		}
 
@@ -1138,10 +1129,10 @@ namespace Brivelin.CyMath.HiddenLine
 		/// </summary>
 		private bool RetireFinished(double sweepX)
 		{
-			ZU face = activeFaces;
-			ZU previousFace = null;
-			NQ segment = activeSegments;
-			NQ previousSegment = null;
+			FaceBounds face = activeFaces;
+			FaceBounds previousFace = null;
+			Segment3 segment = activeSegments;
+			Segment3 previousSegment = null;
 			while (face != null)
 			{
 				if (face.Max.x <= sweepX)
@@ -1226,7 +1217,7 @@ namespace Brivelin.CyMath.HiddenLine
 					activeFaceCount += newFaceCount;
 				}
 				// Segments still active after the last group are final.
-				for (NQ segment = activeSegments; segment != null; segment = segment.ce)
+				for (Segment3 segment = activeSegments; segment != null; segment = segment.ce)
 				{
 					if (!EmitSegment(segment))
 					{
@@ -1312,7 +1303,7 @@ namespace Brivelin.CyMath.HiddenLine
 			{
 				while (enumerator.MoveNext())
 				{
-					((SQ)enumerator.Current).ComputePlane();
+					((Face)enumerator.Current).ComputePlane();
 				}
 			}
 			finally
@@ -1325,15 +1316,15 @@ namespace Brivelin.CyMath.HiddenLine
 			return true;
 		}
 
-		private PU GroupSegments()
+		private VisSegGroupList GroupSegments()
 		{
-			PU groups = new PU(10);
+			VisSegGroupList groups = new VisSegGroupList(10);
 			IEnumerator enumerator = bm.GetEnumerator();
 			try
 			{
 				while (enumerator.MoveNext())
 				{
-					JU segment = (JU)enumerator.Current;
+					VisSeg segment = (VisSeg)enumerator.Current;
 					hVisSegGroup group = groups.FindByTag(segment.Source);
 					if (group != null)
 					{
@@ -1365,11 +1356,11 @@ namespace Brivelin.CyMath.HiddenLine
 			Poly2List poly2List = new Poly2List();
 			if (createPolyLinesHandler != null && getPolyLinesFromTagHandler != null)
 			{
-				foreach (JU segment in bm)
+				foreach (VisSeg segment in bm)
 				{
 					createPolyLinesHandler(this, segment);
 				}
-				foreach (JU segment in bm)
+				foreach (VisSeg segment in bm)
 				{
 					Poly2List value = getPolyLinesFromTagHandler(this, segment.Source);
 					if (value != null)
@@ -1411,7 +1402,7 @@ namespace Brivelin.CyMath.HiddenLine
 			try
 			{
 				double scale = 1.0;
-				SQ face = new SQ(this, 3);
+				Face face = new Face(this, 3);
 				if (!transparent)
 				{
 					face.Index |= 16;
@@ -1440,9 +1431,9 @@ namespace Brivelin.CyMath.HiddenLine
 				_ = bi.Add(p3.y * scale);
 				_ = bj.Add(p3.z * scale);
 				vertexCount = bh.Count;
-				face.cl[0] = new LU(count);
-				face.cl[1] = new LU(count + 1);
-				face.cl[2] = new LU(count + 2);
+				face.cl[0] = new VertexIndex(count);
+				face.cl[1] = new VertexIndex(count + 1);
+				face.cl[2] = new VertexIndex(count + 2);
 				bk.AddItem(face);
 				return true;
 			}
