@@ -37,7 +37,7 @@ namespace A
         /// <summary>
         /// Number of boundary blocks.
         /// </summary>
-        public int f_
+        public int CntBlocks
         {
             // Reads the stored count, which can differ from CountBlocks because the setter below
             // only grows the arrays and never shrinks them.
@@ -66,7 +66,7 @@ namespace A
         /// Copies block data from another block table.
         ///  </summary>
         ///  <param name="source">Table to copy from.</param>
-        public void L(BoundaryBlockTable source) 
+        public void CopyFrom(BoundaryBlockTable source) 
         {         
             // Marks the table as filled so a later Allocate call leaves the copied data untouched.
             alreadyInitialized = true;
@@ -96,7 +96,7 @@ namespace A
         /// Allocates memory for the block table.
         /// </summary>
         /// <param name="cnt_blocks">Number of blocks.</param>
-        public void M(int cnt_blocks) 
+        public void Allocate(int cnt_blocks) 
         {
             // A second Allocate is ignored; the first size and any values already set stay in
             // place.
@@ -113,13 +113,13 @@ namespace A
             parameters1 = new double[cnt_blocks];
             parameters2 = new double[cnt_blocks];
             // Fills every slot with markers, so blocks never set can be told apart from read ones.
-            L();
+            Initialize();
         }
 
         /// <summary>
         /// Initialize boundary conditions.
         /// </summary>
-        public void L()
+        public void Initialize()
         {
             for (int a=0; a<cntBlocks; a++)
             {
@@ -201,7 +201,7 @@ namespace A
         /// </summary>
         /// <param name="blockValue"></param>
         /// <returns></returns>
-        public int L(int blockValue) 
+        public int GetStartNode(int blockValue) 
         {
             // An out-of-range block number returns 1, which cannot be told apart from a real node
             // number 1.
@@ -216,7 +216,7 @@ namespace A
         /// </summary>
         /// <param name="blockValue"></param>
         /// <returns></returns>
-        public int fn(int blockValue) 
+        public int GetEndNode(int blockValue) 
         {
             if (blockValue < 1 || blockValue > cntBlocks)
                 return 1;
@@ -251,7 +251,7 @@ namespace A
         /// Gets boundary element index. (zeroth or first order)
         /// </summary>
         /// <param name="blockValue">Boundary Index</param>
-        public int P(int blockValue) 
+        public int GetBoundaryNode(int blockValue) 
         {
             // Out-of-range block numbers return 1.
             if (blockValue < 1 || blockValue > cntBlocks)
@@ -264,7 +264,7 @@ namespace A
         /// Gets boundary sub-element index (zero - first)
         /// </summary>
         /// <param name="blockValue">Boundary Index</param>
-        public int T(int blockValue) 
+        public int GetElementInTriangle(int blockValue) 
         {
             if (blockValue < 1 || blockValue > cntBlocks)
                 return 1;
@@ -276,7 +276,7 @@ namespace A
         /// Gets block boundary condition parameters
         /// </summary>
         /// <param name="blockValue"></param>
-        public double fp(int blockValue) 
+        public double GetParameter1(int blockValue) 
         {
             // Out-of-range block numbers return 1.0 instead of the -1e300 marker.
             if (blockValue < 1 || blockValue > cntBlocks)
@@ -288,7 +288,7 @@ namespace A
         /// Gets block boundary conditions
         /// </summary>
         /// <param name="blockValue"></param>
-        public double fo(int blockValue) 
+        public double GetParameter2(int blockValue) 
         {
             if (blockValue < 1 || blockValue > cntBlocks)
                 return 1.0;

@@ -321,7 +321,7 @@ namespace A
             // value, element type and two parameters.
             int numberNeuman = Convert.ToInt32(input[0]);  
 	
-            num1.M(numberNeuman);                
+            num1.Allocate(numberNeuman);                
             for (int a = 1; a <= numberNeuman; a++)
             {
                 input = ReadFields(data1);

@@ -294,18 +294,18 @@ namespace DraraLio
     private void ApplyFixedTemperatureNode(int boundary, int side)
     {
       // Only type-1 boundaries may be applied here; any other type throws.
-      if (boundaryTable.T(boundary) != 1)
+      if (boundaryTable.GetElementInTriangle(boundary) != 1)
       {
         throw new Exception(GI.L(31));
       }
       int node;
       if (side == 1)
       {
-        node = boundaryTable.L(boundary);
+        node = boundaryTable.GetStartNode(boundary);
       }
       else
       {
-        node = boundaryTable.fn(boundary);
+        node = boundaryTable.GetEndNode(boundary);
       }
       // Nodes whose coordinate status is not 0 are not constrained. Only a console message is
       // written for them.
@@ -315,7 +315,7 @@ namespace DraraLio
       }
       else
       {
-        double temperature = boundaryTable.fp(boundary);
+        double temperature = boundaryTable.GetParameter1(boundary);
         vh[node] = temperature;
         int rows = S.Rows;
         int row = 1;
@@ -354,20 +354,20 @@ namespace DraraLio
     /// </summary>
     private void ApplyHeatFlux(int boundary)
     {
-      if (boundaryTable.T(boundary) != 2)
+      if (boundaryTable.GetElementInTriangle(boundary) != 2)
       {
         throw new Exception(GI.L(200));
       }
       else
       {
-        int node1 = boundaryTable.L(boundary);
-        int node2 = boundaryTable.fn(boundary);
+        int node1 = boundaryTable.GetStartNode(boundary);
+        int node2 = boundaryTable.GetEndNode(boundary);
         double x1 = coordtab.fq(node1);
         double y1 = coordtab.M(node1);
         double x2 = coordtab.fq(node2);
         double y2 = coordtab.M(node2);
         double length = Math.Sqrt((x2 - x1) * (x2 - x1) + (y2 - y1) * (y2 - y1));
-        double flux = boundaryTable.fp(boundary);
+        double flux = boundaryTable.GetParameter1(boundary);
         lv[node1] = lv[node1] + 0.5 * flux * length;
         lv[node2] = lv[node2] + 0.5 * flux * length;
       }
@@ -378,19 +378,19 @@ namespace DraraLio
     /// </summary>
     private void ApplyConvection(int boundary)
     {
-      if (boundaryTable.T(boundary) != 3)
+      if (boundaryTable.GetElementInTriangle(boundary) != 3)
       {
         throw new Exception(GI.L(289));
       }
-      int node1 = boundaryTable.L(boundary);
-      int node2 = boundaryTable.fn(boundary);
+      int node1 = boundaryTable.GetStartNode(boundary);
+      int node2 = boundaryTable.GetEndNode(boundary);
       double x1 = coordtab.fq(node1);
       double y1 = coordtab.M(node1);
       double x2 = coordtab.fq(node2);
       double y2 = coordtab.M(node2);
       double length = Math.Sqrt((x2 - x1) * (x2 - x1) + (y2 - y1) * (y2 - y1));
-      double alpha = boundaryTable.fp(boundary);
-      double ambient = boundaryTable.fo(boundary);
+      double alpha = boundaryTable.GetParameter1(boundary);
+      double ambient = boundaryTable.GetParameter2(boundary);
       // Example: alpha 8 and length 0.75 give a diagonal of 2 and an off-diagonal of 1. With
       // ambient 20, the load is 60 per node.
       Si[1, 1] = 1.0 / 3 * alpha * length;
@@ -1042,10 +1042,10 @@ namespace DraraLio
           eleTab.L(i, element.dy[0].L, element.dy[1].L, element.dy[2].L);
         }
         //und die Randelementetabelle
-        for (int i = 1; i <= boundaryTable.f_; i++)
+        for (int i = 1; i <= boundaryTable.CntBlocks; i++)
         {
-          int k1 = boundaryTable.L(i);
-          int k2 = boundaryTable.fn(i);
+          int k1 = boundaryTable.GetStartNode(i);
+          int k2 = boundaryTable.GetEndNode(i);
           // Boundary edges whose nodes are both mapped get their new numbers; the others keep
           // their old ones.
           NodePair jk1 = FindMapping(k1, IJTab);
@@ -1232,17 +1232,17 @@ namespace DraraLio
       try
       {
         List<BoundaryFlowEntry> faceFlows = new List<BoundaryFlowEntry>();
-        for (int i = 1; i <= boundaryTable.f_; i++)
+        for (int i = 1; i <= boundaryTable.CntBlocks; i++)
         {
-          int nd1 = boundaryTable.L(i);
-          int nd2 = boundaryTable.fn(i);
+          int nd1 = boundaryTable.GetStartNode(i);
+          int nd2 = boundaryTable.GetEndNode(i);
           double L1 = coordtab.fq(nd2) - coordtab.fq(nd1);
           double L2 = coordtab.M(nd2) - coordtab.M(nd1);
           double L3 = Math.Sqrt(L1 * L1 + L2 * L2);
-          int cod = boundaryTable.T(i);
+          int cod = boundaryTable.GetElementInTriangle(i);
           double faceFlow = 0;
-          double val1 = boundaryTable.fp(i);
-          double val2 = boundaryTable.fo(i);
+          double val1 = boundaryTable.GetParameter1(i);
+          double val2 = boundaryTable.GetParameter2(i);
 
           double rsURS = 0;
           // For convection the reported boundary temperature is the ambient value (second value)
@@ -1270,7 +1270,7 @@ namespace DraraLio
 
 
           //suche diese Flùøche in der FlùSchenverzeichnisliste. Gibt es eine nicht fortfahren, sonst neu anlegen
-          int sec = boundaryTable.P(i);
+          int sec = boundaryTable.GetBoundaryNode(i);
           BoundaryFlowEntry face = null;
           foreach (BoundaryFlowEntry entry in faceFlows)
           {
@@ -1472,7 +1472,7 @@ namespace DraraLio
           sw.WriteLine(GI.L(2268));
           sw.WriteLine(GI.L(412));
           sw.WriteLine(GI.L(2381));
-          sw.WriteLine(boundaryTable.f_);
+          sw.WriteLine(boundaryTable.CntBlocks);
           sw.WriteLine(GI.L(412));
           sw.WriteLine(GI.L(2416));
           sw.WriteLine(GI.L(2529));
@@ -1483,15 +1483,15 @@ namespace DraraLio
             numberFormat.NumberDecimalDigits = 4;
           }
           //schreibe die Randelemente section weise raus.
-          if (boundaryTable.f_ > 0)
+          if (boundaryTable.CntBlocks > 0)
           {
             #region Schreibe die Randelemente wenn es welche gibt
             // Collects the distinct section ids in first-seen order, so the boundaries are written
             // grouped by section.
             List<int> hlpSec = new List<int>();
-            for (int i = 1; i <= boundaryTable.f_; i++)
+            for (int i = 1; i <= boundaryTable.CntBlocks; i++)
             {
-              int n1 = boundaryTable.P(i);
+              int n1 = boundaryTable.GetBoundaryNode(i);
               int ok = -1;
               for (int j = 0; j < hlpSec.Count && ok < 0; j++)
               {
@@ -1510,15 +1510,15 @@ namespace DraraLio
             while (k < hlpSec.Count)
             {
               bereich = -1;
-              for (int i = 1; i <= boundaryTable.f_; i++)
+              for (int i = 1; i <= boundaryTable.CntBlocks; i++)
               {
-                if (boundaryTable.P(i) == hlpSec[k])
+                if (boundaryTable.GetBoundaryNode(i) == hlpSec[k])
                 {
                   // The header for a section is chosen by the type of the first boundary found in
                   // it. Later boundaries of that section reuse it.
                   if (bereich < 0)//fassung am anfung des durchlaufs
                   {
-                    bereich = boundaryTable.T(i);
+                    bereich = boundaryTable.GetElementInTriangle(i);
                     switch (bereich)
                     {
                         //Temperaturrandbedingung
@@ -1536,7 +1536,7 @@ namespace DraraLio
                         break;
                     }
                   }
-                  string ds1 = String.Format(GI.L(3096), boundaryTable.P(i), boundaryTable.L(i), boundaryTable.fn(i), boundaryTable.T(i), boundaryTable.fp(i), boundaryTable.fo(i));
+                  string ds1 = String.Format(GI.L(3096), boundaryTable.GetBoundaryNode(i), boundaryTable.GetStartNode(i), boundaryTable.GetEndNode(i), boundaryTable.GetElementInTriangle(i), boundaryTable.GetParameter1(i), boundaryTable.GetParameter2(i));
                   sw.WriteLine(ds1);
                 }
               }
@@ -1600,9 +1600,9 @@ namespace DraraLio
       }
       if (withBoundarys)
       {
-        for (int i = 1; i <= boundaryTable.f_; i++)
+        for (int i = 1; i <= boundaryTable.CntBlocks; i++)
         {
-          switch (boundaryTable.T(i))
+          switch (boundaryTable.GetElementInTriangle(i))
           {
             case 1:
               break;
@@ -1616,9 +1616,9 @@ namespace DraraLio
               throw new Exception(GI.L(3660) + i.ToString());
           }
         }
-        for (int i = 1; i <= boundaryTable.f_; i++)
+        for (int i = 1; i <= boundaryTable.CntBlocks; i++)
         {
-          if (boundaryTable.T(i) == 1)
+          if (boundaryTable.GetElementInTriangle(i) == 1)
           {
             ApplyFixedTemperature(i, 1, 2);
           }
@@ -1774,13 +1774,13 @@ namespace DraraLio
         }
         //Jetzt ist es nõtig die Randelemente zu hinterlegen. Wenn ich das ganz am Ende mache, dann sind sie ganz
         //Oben in dem Element drin
-        for (int k = 1; k <= boundaryTable.f_; k++)
+        for (int k = 1; k <= boundaryTable.CntBlocks; k++)
         {
-          DraraLio.Fem2DHeat.Plot.HeatNode NodeS = nodes[boundaryTable.L(k) - 1];
-          DraraLio.Fem2DHeat.Plot.HeatNode NodeE = nodes[boundaryTable.fn(k) - 1];
-          DraraLio.Fem2DHeat.Plot.PlotBCElement.eBCType rB1 = (DraraLio.Fem2DHeat.Plot.PlotBCElement.eBCType)boundaryTable.T(k);
-          float rB2 = (float)boundaryTable.fp(k);
-          float rB3 = (float)boundaryTable.fo(k);
+          DraraLio.Fem2DHeat.Plot.HeatNode NodeS = nodes[boundaryTable.GetStartNode(k) - 1];
+          DraraLio.Fem2DHeat.Plot.HeatNode NodeE = nodes[boundaryTable.GetEndNode(k) - 1];
+          DraraLio.Fem2DHeat.Plot.PlotBCElement.eBCType rB1 = (DraraLio.Fem2DHeat.Plot.PlotBCElement.eBCType)boundaryTable.GetElementInTriangle(k);
+          float rB2 = (float)boundaryTable.GetParameter1(k);
+          float rB3 = (float)boundaryTable.GetParameter2(k);
           DraraLio.Fem2DHeat.Plot.PlotBCElement bcElement = new DraraLio.Fem2DHeat.Plot.PlotBCElement(NodeS, NodeE, rB1, rB2, rB3);
           boundaryElements.Add(bcElement);
         }
@@ -2217,10 +2217,10 @@ namespace DraraLio
     /// </summary>
     private int FindBoundary(HeatConduction2D source, int node1, int node2)
     {
-      for (int i = 1; i <= source.boundaryTable.f_; i++)
+      for (int i = 1; i <= source.boundaryTable.CntBlocks; i++)
       {
-        int start = source.boundaryTable.L((int)i);
-        int end = source.boundaryTable.fn((int)i);
+        int start = source.boundaryTable.GetStartNode((int)i);
+        int end = source.boundaryTable.GetEndNode((int)i);
         if (node1 == start && node2 == end)
         {
           return i;
@@ -2307,17 +2307,17 @@ namespace DraraLio
     {
       if (boundary != 0)
       {
-        int sec = source.boundaryTable.P(boundary);
-        double value1 = source.boundaryTable.fp(boundary);
-        double value2 = source.boundaryTable.fo(boundary);
-        int type = source.boundaryTable.T(boundary);
-        int count = this.boundaryTable.f_ + 1;
-        this.boundaryTable.f_ = count;
+        int sec = source.boundaryTable.GetBoundaryNode(boundary);
+        double value1 = source.boundaryTable.GetParameter1(boundary);
+        double value2 = source.boundaryTable.GetParameter2(boundary);
+        int type = source.boundaryTable.GetElementInTriangle(boundary);
+        int count = this.boundaryTable.CntBlocks + 1;
+        this.boundaryTable.CntBlocks = count;
         int first = count;
         this.boundaryTable.T(first, n1, n2);
         this.boundaryTable.H(first, sec, type, value1, value2);
-        count = this.boundaryTable.f_ + 1;
-        this.boundaryTable.f_ = count;
+        count = this.boundaryTable.CntBlocks + 1;
+        this.boundaryTable.CntBlocks = count;
         int second = count;
         this.boundaryTable.T((int)second, n3, n4);
         this.boundaryTable.H(second, sec, type, value1, value2);
@@ -2327,12 +2327,12 @@ namespace DraraLio
     {
       if (boundary != 0)
       {
-        int sec = source.boundaryTable.P(boundary);
-        double value1 = source.boundaryTable.fp(boundary);
-        double value2 = source.boundaryTable.fo(boundary);
-        int type = source.boundaryTable.T(boundary);
-        int count = this.boundaryTable.f_ + 1;
-        this.boundaryTable.f_ = count;
+        int sec = source.boundaryTable.GetBoundaryNode(boundary);
+        double value1 = source.boundaryTable.GetParameter1(boundary);
+        double value2 = source.boundaryTable.GetParameter2(boundary);
+        int type = source.boundaryTable.GetElementInTriangle(boundary);
+        int count = this.boundaryTable.CntBlocks + 1;
+        this.boundaryTable.CntBlocks = count;
         int index = count;
         this.boundaryTable.T(index, n1, n2);
         this.boundaryTable.H(index, sec, type, value1, value2);
@@ -2355,7 +2355,7 @@ namespace DraraLio
       result.coordtab.L(this.coordtab);
       result.eleTab.L(this.eleTab);
       result.materialtab.L(this.materialtab);
-      result.boundaryTable.L(this.boundaryTable);
+      result.boundaryTable.CopyFrom(this.boundaryTable);
       return result;
     }
     #endregion
@@ -2403,13 +2403,13 @@ namespace DraraLio
     {
       this.coordtab.L(cntNodes);
       this.eleTab.L(cntElements);
-      this.boundaryTable.M(cntBoundarys);
+      this.boundaryTable.Allocate(cntBoundarys);
       this.materialtab.L(cntMaterials);
 
     }
     public void ExternStep001_InitBoundaryTable()
     {
-      this.boundaryTable.L();
+      this.boundaryTable.Initialize();
     }
     public void ExternStep002_SetNodeCoord(int i, double x, double y)
     {
@@ -2474,10 +2474,10 @@ namespace DraraLio
     {
       this.coordtab.L(source.coordtab.CntNodes * 4);
       this.eleTab.L(source.eleTab.CntElements * 4);
-      this.boundaryTable.M(source.boundaryTable.f_ * 3);
+      this.boundaryTable.Allocate(source.boundaryTable.CntBlocks * 3);
       this.eleTab.CntElements = 0;
       this.coordtab.CntNodes = 0;
-      this.boundaryTable.f_ = 0;
+      this.boundaryTable.CntBlocks = 0;
       this.materialtab.L(source.materialtab.CntMaterials);
       int nodeCount;
       int material = 1;
@@ -2742,10 +2742,10 @@ namespace DraraLio
     {
       this.coordtab.L(source.coordtab.CntNodes * 4);
       this.eleTab.L(source.eleTab.CntElements * 4);
-      this.boundaryTable.M(source.boundaryTable.f_ * 3);
+      this.boundaryTable.Allocate(source.boundaryTable.CntBlocks * 3);
       this.eleTab.CntElements = 0;
       this.coordtab.CntNodes = 0;
-      this.boundaryTable.f_ = 0;
+      this.boundaryTable.CntBlocks = 0;
       this.materialtab.L(source.materialtab.CntMaterials);
       for (int i = 1; i <= source.materialtab.CntMaterials; i++)
       {
@@ -2861,10 +2861,10 @@ namespace DraraLio
     {
       this.coordtab.L(source.coordtab.CntNodes * 4);
       this.eleTab.L(source.eleTab.CntElements * 4);
-      this.boundaryTable.M(source.boundaryTable.f_ * 3);
+      this.boundaryTable.Allocate(source.boundaryTable.CntBlocks * 3);
       this.eleTab.CntElements = 0;
       this.coordtab.CntNodes = 0;
-      this.boundaryTable.f_ = 0;
+      this.boundaryTable.CntBlocks = 0;
       this.materialtab.L(source.materialtab.CntMaterials);
       for (int i = 1; i <= source.materialtab.CntMaterials; i++)
       {
@@ -2979,10 +2979,10 @@ namespace DraraLio
     {
       this.coordtab.L(source.coordtab.CntNodes * 4);
       this.eleTab.L(source.eleTab.CntElements * 4);
-      this.boundaryTable.M(source.boundaryTable.f_ * 3);
+      this.boundaryTable.Allocate(source.boundaryTable.CntBlocks * 3);
       this.eleTab.CntElements = 0;
       this.coordtab.CntNodes = 0;
-      this.boundaryTable.f_ = 0;
+      this.boundaryTable.CntBlocks = 0;
       this.materialtab.L(source.materialtab.CntMaterials);
       for (int i = 1; i <= source.materialtab.CntMaterials; i++)
       {
