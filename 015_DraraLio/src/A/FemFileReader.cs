@@ -295,7 +295,7 @@ namespace A
             cart2.Init(numnod);
             // Allocate returns early on tables that are already filled, so the tables must be new
             // for these sizes to take effect.
-            elem1.L(numnod); // node array
+            elem1.Allocate(numnod); // node array
             cond1.L(numel); // element array
 
             // Load the node coordinates
@@ -305,7 +305,7 @@ namespace A
                 // its number.
                 input = ReadFields(data1);
                 // input = {NodeNumber, x, y}
-                int iNode = elem1.L(a, Convert.ToDouble(input[1]), Convert.ToDouble(input[2]) );
+                int iNode = elem1.SetNode(a, Convert.ToDouble(input[1]), Convert.ToDouble(input[2]) );
             }
 
             // Every element is flagged for refinement. Column 0 is ignored, like for nodes.

@@ -218,12 +218,12 @@ namespace DraraLio
       nodes[2] = eleTab.M(element);
       nodes[3] = eleTab.P(element);
       int material = eleTab.T(element);
-      double x1 = coordtab.fq(nodes[1]);
-      double y1 = coordtab.M(nodes[1]);
-      double x2 = coordtab.fq(nodes[2]);
-      double y2 = coordtab.M(nodes[2]);
-      double x3 = coordtab.fq(nodes[3]);
-      double y3 = coordtab.M(nodes[3]);
+      double x1 = coordtab.GetX(nodes[1]);
+      double y1 = coordtab.GetY(nodes[1]);
+      double x2 = coordtab.GetX(nodes[2]);
+      double y2 = coordtab.GetY(nodes[2]);
+      double x3 = coordtab.GetX(nodes[3]);
+      double y3 = coordtab.GetY(nodes[3]);
       double lambdaX = materialtab.lamXX(material);
       double lambdaY = materialtab.fw(material);
       // Twice the signed triangle area. Node order (clockwise or counterclockwise) only changes
@@ -309,7 +309,7 @@ namespace DraraLio
       }
       // Nodes whose coordinate status is not 0 are not constrained. Only a console message is
       // written for them.
-      if (coordtab.P(node) != 0)
+      if (coordtab.GetDirichletFlag(node) != 0)
       {
         System.Console.WriteLine(GI.L(124) + node.ToString() + GI.L(159));
       }
@@ -345,7 +345,7 @@ namespace DraraLio
           row++;
         }
         S[node, node] = 1;
-        int status = coordtab.fs(node);
+        int status = coordtab.SetDirichletFlag(node);
       }
     }
     /// <summary>
@@ -362,10 +362,10 @@ namespace DraraLio
       {
         int node1 = boundaryTable.GetStartNode(boundary);
         int node2 = boundaryTable.GetEndNode(boundary);
-        double x1 = coordtab.fq(node1);
-        double y1 = coordtab.M(node1);
-        double x2 = coordtab.fq(node2);
-        double y2 = coordtab.M(node2);
+        double x1 = coordtab.GetX(node1);
+        double y1 = coordtab.GetY(node1);
+        double x2 = coordtab.GetX(node2);
+        double y2 = coordtab.GetY(node2);
         double length = Math.Sqrt((x2 - x1) * (x2 - x1) + (y2 - y1) * (y2 - y1));
         double flux = boundaryTable.GetParameter1(boundary);
         lv[node1] = lv[node1] + 0.5 * flux * length;
@@ -384,10 +384,10 @@ namespace DraraLio
       }
       int node1 = boundaryTable.GetStartNode(boundary);
       int node2 = boundaryTable.GetEndNode(boundary);
-      double x1 = coordtab.fq(node1);
-      double y1 = coordtab.M(node1);
-      double x2 = coordtab.fq(node2);
-      double y2 = coordtab.M(node2);
+      double x1 = coordtab.GetX(node1);
+      double y1 = coordtab.GetY(node1);
+      double x2 = coordtab.GetX(node2);
+      double y2 = coordtab.GetY(node2);
       double length = Math.Sqrt((x2 - x1) * (x2 - x1) + (y2 - y1) * (y2 - y1));
       double alpha = boundaryTable.GetParameter1(boundary);
       double ambient = boundaryTable.GetParameter2(boundary);
@@ -419,12 +419,12 @@ namespace DraraLio
       nodes[1] = eleTab.ft(element);
       nodes[2] = eleTab.M(element);
       nodes[3] = eleTab.P(element);
-      double x1 = coordtab.fq(nodes[1]);
-      double y1 = coordtab.M(nodes[1]);
-      double x2 = coordtab.fq(nodes[2]);
-      double y2 = coordtab.M(nodes[2]);
-      double x3 = coordtab.fq(nodes[3]);
-      double y3 = coordtab.M(nodes[3]);
+      double x1 = coordtab.GetX(nodes[1]);
+      double y1 = coordtab.GetY(nodes[1]);
+      double x2 = coordtab.GetX(nodes[2]);
+      double y2 = coordtab.GetY(nodes[2]);
+      double x3 = coordtab.GetX(nodes[3]);
+      double y3 = coordtab.GetY(nodes[3]);
       Si[1, 1] = y2 - y3;
       Si[1, 2] = x3 - x2;
       Si[1, 3] = x2 * y3 - x3 * y2;
@@ -462,9 +462,9 @@ namespace DraraLio
       nodes[2] = eleTab.M(element);
       nodes[3] = eleTab.P(element);
       List<FemVector> corners = new List<FemVector>();
-      corners.Add(new FemVector(coordtab.fq(nodes[1]), coordtab.M(nodes[1]), 1d));
-      corners.Add(new FemVector(coordtab.fq(nodes[2]), coordtab.M(nodes[2]), 1d));
-      corners.Add(new FemVector(coordtab.fq(nodes[3]), coordtab.M(nodes[3]), 1d));
+      corners.Add(new FemVector(coordtab.GetX(nodes[1]), coordtab.GetY(nodes[1]), 1d));
+      corners.Add(new FemVector(coordtab.GetX(nodes[2]), coordtab.GetY(nodes[2]), 1d));
+      corners.Add(new FemVector(coordtab.GetX(nodes[3]), coordtab.GetY(nodes[3]), 1d));
       List<FemVector> transformed = TransformToElementCoordinates(corners, element);
       return 0.0;
     }
@@ -495,12 +495,12 @@ namespace DraraLio
       else
       {
         int material = eleTab.T(number);
-        double x1 = coordtab.fq(nodes[1]);
-        double y1 = coordtab.M(nodes[1]);
-        double x2 = coordtab.fq(nodes[2]);
-        double y2 = coordtab.M(nodes[2]);
-        double x3 = coordtab.fq(nodes[3]);
-        double y3 = coordtab.M(nodes[3]);
+        double x1 = coordtab.GetX(nodes[1]);
+        double y1 = coordtab.GetY(nodes[1]);
+        double x2 = coordtab.GetX(nodes[2]);
+        double y2 = coordtab.GetY(nodes[2]);
+        double x3 = coordtab.GetX(nodes[3]);
+        double y3 = coordtab.GetY(nodes[3]);
         FemVector[] points = new FemVector[4];
         points[1] = new FemVector(x1, y1, vh[nodes[1]]);
         points[2] = new FemVector(x2, y2, vh[nodes[2]]);
@@ -568,12 +568,12 @@ namespace DraraLio
 
       int material = eleTab.T(number);
       lambda = materialtab.lamXX(material);
-      double x1 = coordtab.fq(nodes[1]);
-      double y1 = coordtab.M(nodes[1]);
-      double x2 = coordtab.fq(nodes[2]);
-      double y2 = coordtab.M(nodes[2]);
-      double x3 = coordtab.fq(nodes[3]);
-      double y3 = coordtab.M(nodes[3]);
+      double x1 = coordtab.GetX(nodes[1]);
+      double y1 = coordtab.GetY(nodes[1]);
+      double x2 = coordtab.GetX(nodes[2]);
+      double y2 = coordtab.GetY(nodes[2]);
+      double x3 = coordtab.GetX(nodes[3]);
+      double y3 = coordtab.GetY(nodes[3]);
       area = 0.5 * Math.Abs((x2 - x1) * (y3 - y1) - (y2 - y1) * (x3 - x1));//3.03.2007 es wurde gerechnet die Fùøche doppelt. Nun korrgiert.
       FemVector[] points = new FemVector[4];
       points[1] = new FemVector(x1, y1, vh[nodes[1]]);
@@ -637,12 +637,12 @@ namespace DraraLio
         return false;
       }
       int material = eleTab.T(number);
-      double x1 = coordtab.fq(nodes[1]);
-      double y1 = coordtab.M(nodes[1]);
-      double x2 = coordtab.fq(nodes[2]);
-      double y2 = coordtab.M(nodes[2]);
-      double x3 = coordtab.fq(nodes[3]);
-      double y3 = coordtab.M(nodes[3]);
+      double x1 = coordtab.GetX(nodes[1]);
+      double y1 = coordtab.GetY(nodes[1]);
+      double x2 = coordtab.GetX(nodes[2]);
+      double y2 = coordtab.GetY(nodes[2]);
+      double x3 = coordtab.GetX(nodes[3]);
+      double y3 = coordtab.GetY(nodes[3]);
       areaEle = 0.5 * Math.Abs((x2 - x1) * (y3 - y1) - (y2 - y1) * (x3 - x1));
       FemVector[] points = new FemVector[4];
       points[1] = new FemVector(x1, y1, vh[nodes[1]]);
@@ -735,12 +735,12 @@ namespace DraraLio
       }
 
       int material = eleTab.T(element);
-      double x1 = coordtab.fq(nodes[1]);
-      double y1 = coordtab.M(nodes[1]);
-      double x2 = coordtab.fq(nodes[2]);
-      double y2 = coordtab.M(nodes[2]);
-      double x3 = coordtab.fq(nodes[3]);
-      double y3 = coordtab.M(nodes[3]);
+      double x1 = coordtab.GetX(nodes[1]);
+      double y1 = coordtab.GetY(nodes[1]);
+      double x2 = coordtab.GetX(nodes[2]);
+      double y2 = coordtab.GetY(nodes[2]);
+      double x3 = coordtab.GetX(nodes[3]);
+      double y3 = coordtab.GetY(nodes[3]);
       area = 0.5 * Math.Abs((x2 - x1) * (y3 - y1) - (y2 - y1) * (x3 - x1));
       lambda = materialtab.lamXX(material);
       double lambdaY = materialtab.fw(material);
@@ -960,9 +960,9 @@ namespace DraraLio
           int n1Pos = eleTab.ft(i);
           int n2Pos = eleTab.M(i);
           int n3Pos = eleTab.P(i);
-          FemVector hlp1 = coordtab.fr(n1Pos);
-          FemVector hlp2 = coordtab.fr(n2Pos);
-          FemVector hlp3 = coordtab.fr(n3Pos);
+          FemVector hlp1 = coordtab.GetNodeVector(n1Pos);
+          FemVector hlp2 = coordtab.GetNodeVector(n2Pos);
+          FemVector hlp3 = coordtab.GetNodeVector(n3Pos);
           TriangleElement element = new TriangleElement(i, n1Pos, n2Pos, n3Pos, hlp1.DistanceTo(hlp2), hlp2.DistanceTo(hlp3), hlp3.DistanceTo(hlp1));
           elements.Add(element);
         }
@@ -1026,12 +1026,12 @@ namespace DraraLio
         CoordinateTable hlpTab = new CoordinateTable();
         // A snapshot of the old coordinates, so nodes already overwritten are never read as a
         // source.
-        hlpTab.L(coordtab);
+        hlpTab.CopyFrom(coordtab);
         foreach (NodePair itir in IJTab)
         {
           if (itir.L != itir.M)
           {
-            coordtab.L(itir.M, hlpTab.fq(itir.L), hlpTab.M(itir.L), (byte)hlpTab.P(itir.L));
+            coordtab.SetNode(itir.M, hlpTab.GetX(itir.L), hlpTab.GetY(itir.L), (byte)hlpTab.GetDirichletFlag(itir.L));
           }
         }
         for (int i = 1; i <= eleTab.CntElements; i++)
@@ -1085,8 +1085,8 @@ namespace DraraLio
         {
           foreach (TriangleEdge edge in element.dy)
           {
-            start = coordtab.fr(edge.L);
-            end = coordtab.fr(edge.M);
+            start = coordtab.GetNodeVector(edge.L);
+            end = coordtab.GetNodeVector(edge.M);
             if (start[1] < minX + tolerance)
             {
               if (start[2] < minY + tolerance)
@@ -1236,8 +1236,8 @@ namespace DraraLio
         {
           int nd1 = boundaryTable.GetStartNode(i);
           int nd2 = boundaryTable.GetEndNode(i);
-          double L1 = coordtab.fq(nd2) - coordtab.fq(nd1);
-          double L2 = coordtab.M(nd2) - coordtab.M(nd1);
+          double L1 = coordtab.GetX(nd2) - coordtab.GetX(nd1);
+          double L2 = coordtab.GetY(nd2) - coordtab.GetY(nd1);
           double L3 = Math.Sqrt(L1 * L1 + L2 * L2);
           int cod = boundaryTable.GetElementInTriangle(i);
           double faceFlow = 0;
@@ -1456,7 +1456,7 @@ namespace DraraLio
           }
           for (int i = 1; i <= coordtab.CntNodes; i++)
           {
-            string s1 = String.Format(GI.L(1895), i, coordtab.fq(i), coordtab.M(i));
+            string s1 = String.Format(GI.L(1895), i, coordtab.GetX(i), coordtab.GetY(i));
             sw.WriteLine(s1);
           }
           sw.WriteLine(GI.L(412));
@@ -1709,14 +1709,14 @@ namespace DraraLio
         float maxY;
         //Trage nun die die Stùtzstellen im Knoten in der Knotentabelle ein.Diese ist fertig und wird nun zwischendurch 
         //nicht mehr verãndert.
-        minX = (float)coordtab.fq(1);
-        maxX = (float)coordtab.fq(1);
-        minY = (float)coordtab.M(1);
-        maxY = (float)coordtab.M(1);
+        minX = (float)coordtab.GetX(1);
+        maxX = (float)coordtab.GetX(1);
+        minY = (float)coordtab.GetY(1);
+        maxY = (float)coordtab.GetY(1);
         for (int k = 1; k <= coordtab.CntNodes; k++)
         {
-          float hlp1 = (float)coordtab.fq(k);
-          float hlp2 = (float)coordtab.M(k);
+          float hlp1 = (float)coordtab.GetX(k);
+          float hlp2 = (float)coordtab.GetY(k);
           minX = Math.Min(minX, hlp1);
           maxX = Math.Max(maxX, hlp1);
           minY = Math.Min(minY, hlp2);
@@ -1847,14 +1847,14 @@ namespace DraraLio
         float minY;
         float maxY;
         //Trage nun die die Stùtzstellen im Knoten in der Knotentabelle ein.
-        minX = (float)this.coordtab.fq(1);
-        maxX = (float)this.coordtab.fq(1);
-        minY = (float)this.coordtab.M(1);
-        maxY = (float)this.coordtab.M(1);
+        minX = (float)this.coordtab.GetX(1);
+        maxX = (float)this.coordtab.GetX(1);
+        minY = (float)this.coordtab.GetY(1);
+        maxY = (float)this.coordtab.GetY(1);
         for (int i = 1; i <= this.coordtab.CntNodes; i++)
         {
-          float hlp1 = (float)this.coordtab.fq(i);
-          float hlp2 = (float)this.coordtab.M(i);
+          float hlp1 = (float)this.coordtab.GetX(i);
+          float hlp2 = (float)this.coordtab.GetY(i);
           minX = Math.Min(minX, hlp1);
           maxX = Math.Max(maxX, hlp1);
           minY = Math.Min(minY, hlp2);
@@ -2102,9 +2102,9 @@ namespace DraraLio
         double sin = Math.Sin(angleGRAD * Math.PI / 180);
         for (int i = 1; i <= coordtab.CntNodes; i++)
         {
-          double x = coordtab.fq(i);
-          double y = coordtab.M(i);
-          int r1 = coordtab.L(i, x * cos - y * sin, x * sin + y * cos);
+          double x = coordtab.GetX(i);
+          double y = coordtab.GetY(i);
+          int r1 = coordtab.SetNode(i, x * cos - y * sin, x * sin + y * cos);
         }
         this.CollectGarbage();
         int anz = coordtab.CntNodes;
@@ -2198,9 +2198,9 @@ namespace DraraLio
     /// <returns></returns>
     private int AddElement(HeatConduction2D source, int sourceElement, FemVector p1, FemVector p2, FemVector p3)
     {
-      int n1 = coordtab.M((FemVector)p1);
-      int n2 = coordtab.M((FemVector)p2);
-      int n3 = coordtab.M((FemVector)p3);
+      int n1 = coordtab.FindNode((FemVector)p1);
+      int n2 = coordtab.FindNode((FemVector)p2);
+      int n3 = coordtab.FindNode((FemVector)p3);
       int material = source.eleTab.T(sourceElement);
       object value = source.eleTab.fv(sourceElement);
       bool toRefine = source.eleTab.fu(sourceElement);
@@ -2245,9 +2245,9 @@ namespace DraraLio
         int n1 = source.eleTab.ft(element);
         int n2 = source.eleTab.M(element);
         int n3 = source.eleTab.P(element);
-        FemVector p1 = source.coordtab.fr(n1);
-        FemVector p2 = source.coordtab.fr(n2);
-        FemVector p3 = source.coordtab.fr(n3);
+        FemVector p1 = source.coordtab.GetNodeVector(n1);
+        FemVector p2 = source.coordtab.GetNodeVector(n2);
+        FemVector p3 = source.coordtab.GetNodeVector(n3);
         int newElement = this.AddElement(source, element, (FemVector)p1, (FemVector)p2, (FemVector)p3);
         int boundary12 = this.FindBoundary(source, n1, n2);
         int boundary23 = this.FindBoundary(source, n2, n3);
@@ -2270,9 +2270,9 @@ namespace DraraLio
         int n1 = source.eleTab.ft(element);
         int n2 = source.eleTab.M(element);
         int n3 = source.eleTab.P(element);
-        FemVector p1 = source.coordtab.fr(n1);
-        FemVector p2 = source.coordtab.fr(n2);
-        FemVector p3 = source.coordtab.fr(n3);
+        FemVector p1 = source.coordtab.GetNodeVector(n1);
+        FemVector p2 = source.coordtab.GetNodeVector(n2);
+        FemVector p3 = source.coordtab.GetNodeVector(n3);
         FemVector m12 = p1.CreateMiddel(p2);
         FemVector m23 = p2.CreateMiddel(p3);
         FemVector m31 = p3.CreateMiddel(p1);
@@ -2352,7 +2352,7 @@ namespace DraraLio
     public HeatConduction2D CloneTopologie()
     {
       HeatConduction2D result = new HeatConduction2D(this.solveType);
-      result.coordtab.L(this.coordtab);
+      result.coordtab.CopyFrom(this.coordtab);
       result.eleTab.L(this.eleTab);
       result.materialtab.L(this.materialtab);
       result.boundaryTable.CopyFrom(this.boundaryTable);
@@ -2363,7 +2363,7 @@ namespace DraraLio
     #region For the Extern Solver
     public FemVector Extern_GetCoordinate(int number)
     {
-      return this.coordtab.fr(number);
+      return this.coordtab.GetNodeVector(number);
     }
     public double Extern_GetTemperature(int number)
     {
@@ -2379,8 +2379,8 @@ namespace DraraLio
       double nearestR = 1E+99;
       for (int i = 1; i <= coordtab.CntNodes; i++)
       {
-        double x_D = x - this.coordtab.fq(i);
-        double y_D = y - this.coordtab.M(i);
+        double x_D = x - this.coordtab.GetX(i);
+        double y_D = y - this.coordtab.GetY(i);
         double r = Math.Sqrt(x_D * x_D + y_D * y_D);
         if (r <= catchRadius && r < nearestR)
         {
@@ -2401,7 +2401,7 @@ namespace DraraLio
     /// </summary>
     public void ExternStep001_Init(int cntNodes, int cntElements, int cntMaterials, int cntBoundarys)
     {
-      this.coordtab.L(cntNodes);
+      this.coordtab.Allocate(cntNodes);
       this.eleTab.L(cntElements);
       this.boundaryTable.Allocate(cntBoundarys);
       this.materialtab.L(cntMaterials);
@@ -2413,7 +2413,7 @@ namespace DraraLio
     }
     public void ExternStep002_SetNodeCoord(int i, double x, double y)
     {
-      int status = this.coordtab.L(i, x, y);
+      int status = this.coordtab.SetNode(i, x, y);
     }
     public void ExternStep003_SetMaterial(int i, double lambda)
     {
@@ -2472,7 +2472,7 @@ namespace DraraLio
     /// </summary>
     private void RefineAll(HeatConduction2D source)
     {
-      this.coordtab.L(source.coordtab.CntNodes * 4);
+      this.coordtab.Allocate(source.coordtab.CntNodes * 4);
       this.eleTab.L(source.eleTab.CntElements * 4);
       this.boundaryTable.Allocate(source.boundaryTable.CntBlocks * 3);
       this.eleTab.CntElements = 0;
@@ -2548,9 +2548,9 @@ namespace DraraLio
       int n1 = source.eleTab.ft(element);
       int n2 = source.eleTab.M(element);
       int n3 = source.eleTab.P(element);
-      FemVector p1 = source.coordtab.fr(n1);
-      FemVector p2 = source.coordtab.fr(n2);
-      FemVector p3 = source.coordtab.fr(n3);
+      FemVector p1 = source.coordtab.GetNodeVector(n1);
+      FemVector p2 = source.coordtab.GetNodeVector(n2);
+      FemVector p3 = source.coordtab.GetNodeVector(n3);
       int newElement = this.AddElement(source, element, (FemVector)p1, (FemVector)p2, (FemVector)p3);
       int boundary12 = this.FindBoundary(source, n1, n2);
       int boundary23 = this.FindBoundary(source, n2, n3);
@@ -2575,9 +2575,9 @@ namespace DraraLio
       int n1 = edge.L;
       int n2 = edge.M;
       int n3 = element.dy[next].M;
-      FemVector p1 = source.coordtab.fr(n1);
-      FemVector p2 = source.coordtab.fr(n2);
-      FemVector p3 = source.coordtab.fr(n3);
+      FemVector p1 = source.coordtab.GetNodeVector(n1);
+      FemVector p2 = source.coordtab.GetNodeVector(n2);
+      FemVector p3 = source.coordtab.GetNodeVector(n3);
       FemVector middle = p1.CreateMiddel(p2);
       int element1 = this.AddElement(source, elementIndex, (FemVector)p1, (FemVector)middle, (FemVector)p3);
       int element2 = this.AddElement(source, elementIndex, (FemVector)middle, (FemVector)p2, (FemVector)p3);
@@ -2740,7 +2740,7 @@ namespace DraraLio
     /// </summary>
     private bool RefineByFlow(HeatConduction2D source, int maxNodes, double fraction)
     {
-      this.coordtab.L(source.coordtab.CntNodes * 4);
+      this.coordtab.Allocate(source.coordtab.CntNodes * 4);
       this.eleTab.L(source.eleTab.CntElements * 4);
       this.boundaryTable.Allocate(source.boundaryTable.CntBlocks * 3);
       this.eleTab.CntElements = 0;
@@ -2756,7 +2756,7 @@ namespace DraraLio
       this.coordtab.CntNodes = source.CntNodes;
       for (int i = 1; i <= source.CntNodes; i++)
       {
-        this.coordtab.L(i, source.coordtab.fq(i), source.coordtab.M(i));
+        this.coordtab.SetNode(i, source.coordtab.GetX(i), source.coordtab.GetY(i));
       }
 
       double minValue = 1e+300;
@@ -2767,9 +2767,9 @@ namespace DraraLio
         int n1Pos = source.eleTab.ft(i);
         int n2Pos = source.eleTab.M(i);
         int n3Pos = source.eleTab.P(i);
-        FemVector hlp1 = source.coordtab.fr(n1Pos);
-        FemVector hlp2 = source.coordtab.fr(n2Pos);
-        FemVector hlp3 = source.coordtab.fr(n3Pos);
+        FemVector hlp1 = source.coordtab.GetNodeVector(n1Pos);
+        FemVector hlp2 = source.coordtab.GetNodeVector(n2Pos);
+        FemVector hlp3 = source.coordtab.GetNodeVector(n3Pos);
         double diff = (double)source.eleTab.fv(i);
         minValue = Math.Min(minValue, diff);
         maxValue = Math.Max(maxValue, diff);
@@ -2859,7 +2859,7 @@ namespace DraraLio
     /// </summary>
     private bool RefineByTemperature(HeatConduction2D source, int maxNodes, double fraction)
     {
-      this.coordtab.L(source.coordtab.CntNodes * 4);
+      this.coordtab.Allocate(source.coordtab.CntNodes * 4);
       this.eleTab.L(source.eleTab.CntElements * 4);
       this.boundaryTable.Allocate(source.boundaryTable.CntBlocks * 3);
       this.eleTab.CntElements = 0;
@@ -2874,7 +2874,7 @@ namespace DraraLio
       this.coordtab.CntNodes = source.CntNodes;
       for (int i = 1; i <= source.CntNodes; i++)
       {
-        int status = this.coordtab.L(i, source.coordtab.fq(i), source.coordtab.M(i));
+        int status = this.coordtab.SetNode(i, source.coordtab.GetX(i), source.coordtab.GetY(i));
       }
 
       double minValue = 1e+300;
@@ -2885,9 +2885,9 @@ namespace DraraLio
         int n1Pos = source.eleTab.ft(i);
         int n2Pos = source.eleTab.M(i);
         int n3Pos = source.eleTab.P(i);
-        FemVector hlp1 = source.coordtab.fr(n1Pos);
-        FemVector hlp2 = source.coordtab.fr(n2Pos);
-        FemVector hlp3 = source.coordtab.fr(n3Pos);
+        FemVector hlp1 = source.coordtab.GetNodeVector(n1Pos);
+        FemVector hlp2 = source.coordtab.GetNodeVector(n2Pos);
+        FemVector hlp3 = source.coordtab.GetNodeVector(n3Pos);
         double diff = (double)source.eleTab.fv(i);
         minValue = Math.Min(minValue, diff);
         maxValue = Math.Max(maxValue, diff);
@@ -2977,7 +2977,7 @@ namespace DraraLio
     /// </summary>
     private void RefineByEdgeLength(HeatConduction2D source, int maxNodes)
     {
-      this.coordtab.L(source.coordtab.CntNodes * 4);
+      this.coordtab.Allocate(source.coordtab.CntNodes * 4);
       this.eleTab.L(source.eleTab.CntElements * 4);
       this.boundaryTable.Allocate(source.boundaryTable.CntBlocks * 3);
       this.eleTab.CntElements = 0;
@@ -2992,7 +2992,7 @@ namespace DraraLio
       this.coordtab.CntNodes = source.CntNodes;
       for (int i = 1; i <= source.CntNodes; i++)
       {
-        this.coordtab.L(i, source.coordtab.fq(i), source.coordtab.M(i));
+        this.coordtab.SetNode(i, source.coordtab.GetX(i), source.coordtab.GetY(i));
       }
 
       List<TriangleElement> elements = new List<TriangleElement>();
@@ -3001,9 +3001,9 @@ namespace DraraLio
         int n1Pos = source.eleTab.ft(i);
         int n2Pos = source.eleTab.M(i);
         int n3Pos = source.eleTab.P(i);
-        FemVector hlp1 = source.coordtab.fr(n1Pos);
-        FemVector hlp2 = source.coordtab.fr(n2Pos);
-        FemVector hlp3 = source.coordtab.fr(n3Pos);
+        FemVector hlp1 = source.coordtab.GetNodeVector(n1Pos);
+        FemVector hlp2 = source.coordtab.GetNodeVector(n2Pos);
+        FemVector hlp3 = source.coordtab.GetNodeVector(n3Pos);
         TriangleElement element = new TriangleElement(i, n1Pos, n2Pos, n3Pos, hlp1.DistanceTo(hlp2), hlp2.DistanceTo(hlp3), hlp3.DistanceTo(hlp1));
         elements.Add(element);
       }

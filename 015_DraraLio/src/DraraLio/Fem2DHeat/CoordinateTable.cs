@@ -69,7 +69,7 @@ namespace DraraLio.Fem2DHeat
         /// Copies node table data from another node table.
         /// </summary>
         /// <param name="source">Node table for copying.</param>
-        public void L(CoordinateTable source)
+        public void CopyFrom(CoordinateTable source)
         {
             // Only as many slots as the source's node count are copied, so the extra capacity
             // FindOrInsertNode needs is lost.
@@ -89,7 +89,7 @@ namespace DraraLio.Fem2DHeat
         /// Allocate memory for the node table arrays.
         /// </summary>
         /// <param name="cnt_node"></param>
-        public void L(int cnt_node)
+        public void Allocate(int cnt_node)
         {
 
             // Repeated Allocate calls keep the first size and values.
@@ -119,7 +119,7 @@ namespace DraraLio.Fem2DHeat
         /// <param name="x"></param>
         /// <param name="y"></param>
         /// <returns></returns>
-        public int L(int num, double x, double y)
+        public int SetNode(int num, double x, double y)
         {
 
             // Returns 1 for an out-of-range node number and 0 on success.
@@ -140,7 +140,7 @@ namespace DraraLio.Fem2DHeat
         /// <param name="y"></param>
         /// <param name="dirichlet"></param>
         /// <returns></returns>
-        public int L(int num, double x, double y, byte dirichlet)
+        public int SetNode(int num, double x, double y, byte dirichlet)
         {
             if (num < 1 || num > cnt_node)
                 return 1;
@@ -156,7 +156,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="num"></param>
         /// <returns></returns>
-        public double fq(int num)
+        public double GetX(int num)
         {
             // No range check: an index outside 1..CntNodes throws.
             return x_coords[num - 1];
@@ -167,7 +167,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="num"></param>
         /// <returns></returns>
-        public double M(int num)
+        public double GetY(int num)
         {
             return y_coords[num - 1];
         }
@@ -177,7 +177,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="num"></param>
         /// <returns></returns>
-        public FemVector fr(int num)
+        public FemVector GetNodeVector(int num)
         {
             return new FemVector(x_coords[num - 1], y_coords[num - 1]);
         }
@@ -187,7 +187,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="coord"></param>
         /// <returns></returns>
-        public int M(FemVector coord)
+        public int FindNode(FemVector coord)
         {
             int num_node = -1;
             for (int a = 0; a < cnt_node; a++)
@@ -226,7 +226,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="num"></param>
         /// <returns></returns>
-        public int fs(int num)
+        public int SetDirichletFlag(int num)
         {
             if (num < 1 || num > cnt_node)
                 return 1;
@@ -241,7 +241,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="num"></param>
         /// <returns></returns>
-        public int P(int num)
+        public int GetDirichletFlag(int num)
         {
             // Out-of-range node numbers return 1, the same value as a set Dirichlet flag.
             if (num < 1 || num > cnt_node)
