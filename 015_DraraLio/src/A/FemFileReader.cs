@@ -296,7 +296,7 @@ namespace A
             // Allocate returns early on tables that are already filled, so the tables must be new
             // for these sizes to take effect.
             elem1.Allocate(numnod); // node array
-            cond1.L(numel); // element array
+            cond1.Allocate(numel); // element array
 
             // Load the node coordinates
             for (int a = 1; a <= numnod; a++)
@@ -313,7 +313,7 @@ namespace A
             {
                 input = ReadFields(data1);
                 // input = {TriangleNumber, Node1, Node2, Node3, MB }
-                cond1.L(a, Convert.ToInt32(input[1]), Convert.ToInt32(input[2]),Convert.ToInt32(input[3]),Convert.ToInt32(input[4]), true); // ny element
+                cond1.AddTriangle(a, Convert.ToInt32(input[1]), Convert.ToInt32(input[2]),Convert.ToInt32(input[3]),Convert.ToInt32(input[4]), true); // ny element
             }
             input = ReadFields(data1);
 			

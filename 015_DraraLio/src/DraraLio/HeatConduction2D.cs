@@ -214,10 +214,10 @@ namespace DraraLio
     private int AddElementStiffness(int element, ref double area)
     {
       int[] nodes = new int[4];
-      nodes[1] = eleTab.ft(element);
-      nodes[2] = eleTab.M(element);
-      nodes[3] = eleTab.P(element);
-      int material = eleTab.T(element);
+      nodes[1] = eleTab.GetNode1(element);
+      nodes[2] = eleTab.GetNode2(element);
+      nodes[3] = eleTab.GetNode3(element);
+      int material = eleTab.GetMaterial(element);
       double x1 = coordtab.GetX(nodes[1]);
       double y1 = coordtab.GetY(nodes[1]);
       double x2 = coordtab.GetX(nodes[2]);
@@ -416,9 +416,9 @@ namespace DraraLio
     internal List<FemVector> TransformToElementCoordinates(List<FemVector> points, int element)
     {
       int[] nodes = new int[4];
-      nodes[1] = eleTab.ft(element);
-      nodes[2] = eleTab.M(element);
-      nodes[3] = eleTab.P(element);
+      nodes[1] = eleTab.GetNode1(element);
+      nodes[2] = eleTab.GetNode2(element);
+      nodes[3] = eleTab.GetNode3(element);
       double x1 = coordtab.GetX(nodes[1]);
       double y1 = coordtab.GetY(nodes[1]);
       double x2 = coordtab.GetX(nodes[2]);
@@ -458,9 +458,9 @@ namespace DraraLio
     internal double CalcElementShape(int element)
     {
       int[] nodes = new int[4];
-      nodes[1] = eleTab.ft(element);
-      nodes[2] = eleTab.M(element);
-      nodes[3] = eleTab.P(element);
+      nodes[1] = eleTab.GetNode1(element);
+      nodes[2] = eleTab.GetNode2(element);
+      nodes[3] = eleTab.GetNode3(element);
       List<FemVector> corners = new List<FemVector>();
       corners.Add(new FemVector(coordtab.GetX(nodes[1]), coordtab.GetY(nodes[1]), 1d));
       corners.Add(new FemVector(coordtab.GetX(nodes[2]), coordtab.GetY(nodes[2]), 1d));
@@ -476,9 +476,9 @@ namespace DraraLio
     public double Calc_TemperaturSlope(int number)
     {
       int[] nodes = new int[4];
-      nodes[1] = eleTab.ft(number);
-      nodes[2] = eleTab.M(number);
-      nodes[3] = eleTab.P(number);
+      nodes[1] = eleTab.GetNode1(number);
+      nodes[2] = eleTab.GetNode2(number);
+      nodes[3] = eleTab.GetNode3(number);
       int count = vh.Count;
       if (nodes[1] > count)
       {
@@ -494,7 +494,7 @@ namespace DraraLio
       }
       else
       {
-        int material = eleTab.T(number);
+        int material = eleTab.GetMaterial(number);
         double x1 = coordtab.GetX(nodes[1]);
         double y1 = coordtab.GetY(nodes[1]);
         double x2 = coordtab.GetX(nodes[2]);
@@ -549,9 +549,9 @@ namespace DraraLio
     public bool Calc_TemperaturSlope(int number, ref double slope, ref double area, ref double lambda)
     {
       int[] nodes = new int[4];
-      nodes[1] = eleTab.ft(number);
-      nodes[2] = eleTab.M(number);
-      nodes[3] = eleTab.P(number);
+      nodes[1] = eleTab.GetNode1(number);
+      nodes[2] = eleTab.GetNode2(number);
+      nodes[3] = eleTab.GetNode3(number);
       int count = vh.Count;
       if (nodes[1] > count)
       {
@@ -566,7 +566,7 @@ namespace DraraLio
         return false;
       }
 
-      int material = eleTab.T(number);
+      int material = eleTab.GetMaterial(number);
       lambda = materialtab.lamXX(material);
       double x1 = coordtab.GetX(nodes[1]);
       double y1 = coordtab.GetY(nodes[1]);
@@ -620,9 +620,9 @@ namespace DraraLio
       deltaT = 0.0;
       areaEle = 0.0;
       int[] nodes = new int[4];
-      nodes[1] = eleTab.ft(number);
-      nodes[2] = eleTab.M(number);
-      nodes[3] = eleTab.P(number);
+      nodes[1] = eleTab.GetNode1(number);
+      nodes[2] = eleTab.GetNode2(number);
+      nodes[3] = eleTab.GetNode3(number);
       int count = vh.Count;
       if (nodes[1] > count)
       {
@@ -636,7 +636,7 @@ namespace DraraLio
       {
         return false;
       }
-      int material = eleTab.T(number);
+      int material = eleTab.GetMaterial(number);
       double x1 = coordtab.GetX(nodes[1]);
       double y1 = coordtab.GetY(nodes[1]);
       double x2 = coordtab.GetX(nodes[2]);
@@ -660,9 +660,9 @@ namespace DraraLio
     public double Calc_DeltaT(int number)
     {
       int[] nodes = new int[3];
-      nodes[0] = eleTab.ft(number);
-      nodes[1] = eleTab.M(number);
-      nodes[2] = eleTab.P(number);
+      nodes[0] = eleTab.GetNode1(number);
+      nodes[1] = eleTab.GetNode2(number);
+      nodes[2] = eleTab.GetNode3(number);
       double minT = Math.Min(vh[nodes[0]], vh[nodes[1]]);
       double maxT = Math.Max(vh[nodes[0]], vh[nodes[1]]);
       minT = Math.Min(minT, vh[nodes[2]]);
@@ -671,9 +671,9 @@ namespace DraraLio
     public void Calc_DeltaT(int number, out double minT, out double maxT)
     {
       int[] nodes = new int[3];
-      nodes[0] = eleTab.ft(number);
-      nodes[1] = eleTab.M(number);
-      nodes[2] = eleTab.P(number);
+      nodes[0] = eleTab.GetNode1(number);
+      nodes[1] = eleTab.GetNode2(number);
+      nodes[2] = eleTab.GetNode3(number);
       minT = Math.Min(vh[nodes[0]], vh[nodes[1]]);
       maxT = Math.Max(vh[nodes[0]], vh[nodes[1]]);
       minT = Math.Min(minT, vh[nodes[2]]);
@@ -717,9 +717,9 @@ namespace DraraLio
       // nothing for skipped elements.
       flow = length = deltaT = lambda = height = area = 0;
       int[] nodes = new int[4];
-      nodes[1] = eleTab.ft(element);
-      nodes[2] = eleTab.M(element);
-      nodes[3] = eleTab.P(element);
+      nodes[1] = eleTab.GetNode1(element);
+      nodes[2] = eleTab.GetNode2(element);
+      nodes[3] = eleTab.GetNode3(element);
       int count = vh.Count;
       if (nodes[1] > count)
       {
@@ -734,7 +734,7 @@ namespace DraraLio
         return false;
       }
 
-      int material = eleTab.T(element);
+      int material = eleTab.GetMaterial(element);
       double x1 = coordtab.GetX(nodes[1]);
       double y1 = coordtab.GetY(nodes[1]);
       double x2 = coordtab.GetX(nodes[2]);
@@ -957,9 +957,9 @@ namespace DraraLio
         List<TriangleElement> elements = new List<TriangleElement>();
         for (int i = 1; i <= eleTab.CntElements; i++)
         {
-          int n1Pos = eleTab.ft(i);
-          int n2Pos = eleTab.M(i);
-          int n3Pos = eleTab.P(i);
+          int n1Pos = eleTab.GetNode1(i);
+          int n2Pos = eleTab.GetNode2(i);
+          int n3Pos = eleTab.GetNode3(i);
           FemVector hlp1 = coordtab.GetNodeVector(n1Pos);
           FemVector hlp2 = coordtab.GetNodeVector(n2Pos);
           FemVector hlp3 = coordtab.GetNodeVector(n3Pos);
@@ -1039,7 +1039,7 @@ namespace DraraLio
           TriangleElement element = elements[i - 1];
           // The TriangleElement edges already carry the new node numbers, because NumberBoundaryRow rewrote
           // them.
-          eleTab.L(i, element.dy[0].L, element.dy[1].L, element.dy[2].L);
+          eleTab.AddTriangle(i, element.dy[0].L, element.dy[1].L, element.dy[2].L);
         }
         //und die Randelementetabelle
         for (int i = 1; i <= boundaryTable.CntBlocks; i++)
@@ -1221,7 +1221,7 @@ namespace DraraLio
     public int CalcBandWidth()
     {
       // Delegates to the element table.
-      return eleTab.L();
+      return eleTab.ComputeBandwidth();
     }
     /// <summary>
     /// Collects, per boundary section, the total edge length, the heat flow and the coldest node.
@@ -1465,7 +1465,7 @@ namespace DraraLio
           sw.WriteLine(GI.L(2132));
           for (int i = 1; i <= eleTab.CntElements; i++)
           {
-            string s1 = String.Format(GI.L(2209), i, eleTab.ft(i), eleTab.M(i), eleTab.P(i), eleTab.T(i));
+            string s1 = String.Format(GI.L(2209), i, eleTab.GetNode1(i), eleTab.GetNode2(i), eleTab.GetNode3(i), eleTab.GetMaterial(i));
             sw.WriteLine(s1);
           }
           sw.WriteLine(GI.L(412));
@@ -1756,19 +1756,19 @@ namespace DraraLio
           {
             intervalnode = new HeatNode(0f, 0f, 0f);
           }
-          int n1 = eleTab.ft(k);
-          int n2 = eleTab.M(k);
-          int n3 = eleTab.P(k);
+          int n1 = eleTab.GetNode1(k);
+          int n2 = eleTab.GetNode2(k);
+          int n3 = eleTab.GetNode3(k);
           PlotElementBase pe=null;
           if (fillColorType == 2)
           {
             // The plot node list is 0-based while node numbers start at 1, hence n - 1.
-            pe = new PlotTriangleElement16(nodes[n1 - 1], nodes[n2 - 1], nodes[n3 - 1], intervalnode, eleTab.T(k));
+            pe = new PlotTriangleElement16(nodes[n1 - 1], nodes[n2 - 1], nodes[n3 - 1], intervalnode, eleTab.GetMaterial(k));
             elements.Add(pe);
           }
           else
           {
-            pe = new PlotTriangleElement(nodes[n1 - 1], nodes[n2 - 1], nodes[n3 - 1], intervalnode, eleTab.T(k));
+            pe = new PlotTriangleElement(nodes[n1 - 1], nodes[n2 - 1], nodes[n3 - 1], intervalnode, eleTab.GetMaterial(k));
             elements.Add(pe);
           }
         }
@@ -1839,7 +1839,7 @@ namespace DraraLio
         //Sortiere alle Elemente nach dem Materialtype
         for (int i = 1; i <= this.eleTab.CntElements; i++)
         {
-          groups[this.eleTab.T(i)].Elements.Add(i);
+          groups[this.eleTab.GetMaterial(i)].Elements.Add(i);
         }
         List<DraraLio.Fem2DHeat.Plot.HeatNode> nodes = new List<DraraLio.Fem2DHeat.Plot.HeatNode>();
         float minX;
@@ -1938,9 +1938,9 @@ namespace DraraLio
         for (int i = 0; i < group.Elements.Count; i++)
         {
           int i1 = group.Elements[i];
-          int n1 = this.eleTab.ft(i1);
-          int n2 = this.eleTab.M(i1);
-          int n3 = this.eleTab.P(i1);
+          int n1 = this.eleTab.GetNode1(i1);
+          int n2 = this.eleTab.GetNode2(i1);
+          int n3 = this.eleTab.GetNode3(i1);
           double length;
           double dT;
           double lambda;
@@ -1983,13 +1983,13 @@ namespace DraraLio
         for (int i = 0; i < group.Elements.Count; i++)
         {
           int i1 = group.Elements[i];
-          int n1 = this.eleTab.ft(i1);
-          int n2 = this.eleTab.M(i1);
-          int n3 = this.eleTab.P(i1);
+          int n1 = this.eleTab.GetNode1(i1);
+          int n2 = this.eleTab.GetNode2(i1);
+          int n3 = this.eleTab.GetNode3(i1);
           DraraLio.Fem2DHeat.Plot.PlotElementBase pe = new PlotTriangleElement(new DraraLio.Fem2DHeat.Plot.HeatNode(nodes[n1 - 1].coords[0], nodes[n1 - 1].coords[1], nodeFlows[n1 - 1]),
                                                                                 new DraraLio.Fem2DHeat.Plot.HeatNode(nodes[n2 - 1].coords[0], nodes[n2 - 1].coords[1], nodeFlows[n2 - 1]),
                                                                                 new DraraLio.Fem2DHeat.Plot.HeatNode(nodes[n3 - 1].coords[0], nodes[n3 - 1].coords[1], nodeFlows[n3 - 1]),
-                                                                                elementNodes[i1], this.eleTab.T(i1));
+                                                                                elementNodes[i1], this.eleTab.GetMaterial(i1));
           flowElements.Add(pe);
         }
       }
@@ -2201,11 +2201,11 @@ namespace DraraLio
       int n1 = coordtab.FindNode((FemVector)p1);
       int n2 = coordtab.FindNode((FemVector)p2);
       int n3 = coordtab.FindNode((FemVector)p3);
-      int material = source.eleTab.T(sourceElement);
-      object value = source.eleTab.fv(sourceElement);
-      bool toRefine = source.eleTab.fu(sourceElement);
+      int material = source.eleTab.GetMaterial(sourceElement);
+      object value = source.eleTab.GetTag(sourceElement);
+      bool toRefine = source.eleTab.GetToRefine(sourceElement);
       this.eleTab.CntElements++;
-      this.eleTab.L(this.eleTab.CntElements, n1, n2, n3, material, value, toRefine);
+      this.eleTab.AddTriangle(this.eleTab.CntElements, n1, n2, n3, material, value, toRefine);
       p1.tag = n1;
       p2.tag = n2;
       p3.tag = n3;
@@ -2240,11 +2240,11 @@ namespace DraraLio
     /// </summary>
     private void RefineElement(HeatConduction2D source, int element)
     {
-      if (!(bool)source.eleTab.fu(element))
+      if (!(bool)source.eleTab.GetToRefine(element))
       {
-        int n1 = source.eleTab.ft(element);
-        int n2 = source.eleTab.M(element);
-        int n3 = source.eleTab.P(element);
+        int n1 = source.eleTab.GetNode1(element);
+        int n2 = source.eleTab.GetNode2(element);
+        int n3 = source.eleTab.GetNode3(element);
         FemVector p1 = source.coordtab.GetNodeVector(n1);
         FemVector p2 = source.coordtab.GetNodeVector(n2);
         FemVector p3 = source.coordtab.GetNodeVector(n3);
@@ -2254,22 +2254,22 @@ namespace DraraLio
         int boundary31 = this.FindBoundary(source, n3, n1);
         if (boundary12 != 0)
         {
-          this.AddBoundary(boundary12, source, this.eleTab.ft(newElement), this.eleTab.M(newElement));
+          this.AddBoundary(boundary12, source, this.eleTab.GetNode1(newElement), this.eleTab.GetNode2(newElement));
         }
         if (boundary23 != 0)
         {
-          this.AddBoundary(boundary23, source, this.eleTab.M(newElement), this.eleTab.P(newElement));
+          this.AddBoundary(boundary23, source, this.eleTab.GetNode2(newElement), this.eleTab.GetNode3(newElement));
         }
         if (boundary31 != 0)
         {
-          this.AddBoundary(boundary31, source, this.eleTab.P(newElement), this.eleTab.ft(newElement));
+          this.AddBoundary(boundary31, source, this.eleTab.GetNode3(newElement), this.eleTab.GetNode1(newElement));
         }
       }
       else
       {
-        int n1 = source.eleTab.ft(element);
-        int n2 = source.eleTab.M(element);
-        int n3 = source.eleTab.P(element);
+        int n1 = source.eleTab.GetNode1(element);
+        int n2 = source.eleTab.GetNode2(element);
+        int n3 = source.eleTab.GetNode3(element);
         FemVector p1 = source.coordtab.GetNodeVector(n1);
         FemVector p2 = source.coordtab.GetNodeVector(n2);
         FemVector p3 = source.coordtab.GetNodeVector(n3);
@@ -2287,15 +2287,15 @@ namespace DraraLio
         if (boundary12 != 0)
         {
           // The halves follow the child elements' edges, so their nodes match the new numbering.
-          this.AddSplitBoundary(boundary12, source, this.eleTab.ft(element1), this.eleTab.M(element1), this.eleTab.ft(element2), this.eleTab.M(element2));
+          this.AddSplitBoundary(boundary12, source, this.eleTab.GetNode1(element1), this.eleTab.GetNode2(element1), this.eleTab.GetNode1(element2), this.eleTab.GetNode2(element2));
         }
         if (boundary23 != 0)
         {
-          this.AddSplitBoundary(boundary23, source, this.eleTab.M(element2), this.eleTab.P(element2), this.eleTab.M(element4), this.eleTab.P(element4));
+          this.AddSplitBoundary(boundary23, source, this.eleTab.GetNode2(element2), this.eleTab.GetNode3(element2), this.eleTab.GetNode2(element4), this.eleTab.GetNode3(element4));
         }
         if (boundary31 != 0)
         {
-          this.AddSplitBoundary(boundary31, source, this.eleTab.P(element4), this.eleTab.ft(element4), this.eleTab.P(element1), this.eleTab.ft(element1));
+          this.AddSplitBoundary(boundary31, source, this.eleTab.GetNode3(element4), this.eleTab.GetNode1(element4), this.eleTab.GetNode3(element1), this.eleTab.GetNode1(element1));
         }
       }
     }
@@ -2353,7 +2353,7 @@ namespace DraraLio
     {
       HeatConduction2D result = new HeatConduction2D(this.solveType);
       result.coordtab.CopyFrom(this.coordtab);
-      result.eleTab.L(this.eleTab);
+      result.eleTab.CopyFrom(this.eleTab);
       result.materialtab.L(this.materialtab);
       result.boundaryTable.CopyFrom(this.boundaryTable);
       return result;
@@ -2402,7 +2402,7 @@ namespace DraraLio
     public void ExternStep001_Init(int cntNodes, int cntElements, int cntMaterials, int cntBoundarys)
     {
       this.coordtab.Allocate(cntNodes);
-      this.eleTab.L(cntElements);
+      this.eleTab.Allocate(cntElements);
       this.boundaryTable.Allocate(cntBoundarys);
       this.materialtab.L(cntMaterials);
 
@@ -2426,7 +2426,7 @@ namespace DraraLio
     }
     public void ExternStep004_SetElement(int i, int n1, int n2, int n3, int matID, bool toRefine)
     {
-      this.eleTab.L(i, n1, n2, n3, matID, toRefine);
+      this.eleTab.AddTriangle(i, n1, n2, n3, matID, toRefine);
     }
     /// <summary>
     /// Sets the nodes and the data of one boundary entry, which must be within the size given to
@@ -2473,7 +2473,7 @@ namespace DraraLio
     private void RefineAll(HeatConduction2D source)
     {
       this.coordtab.Allocate(source.coordtab.CntNodes * 4);
-      this.eleTab.L(source.eleTab.CntElements * 4);
+      this.eleTab.Allocate(source.eleTab.CntElements * 4);
       this.boundaryTable.Allocate(source.boundaryTable.CntBlocks * 3);
       this.eleTab.CntElements = 0;
       this.coordtab.CntNodes = 0;
@@ -2545,9 +2545,9 @@ namespace DraraLio
     }
     private void CopyElement(HeatConduction2D source, int element)
     {
-      int n1 = source.eleTab.ft(element);
-      int n2 = source.eleTab.M(element);
-      int n3 = source.eleTab.P(element);
+      int n1 = source.eleTab.GetNode1(element);
+      int n2 = source.eleTab.GetNode2(element);
+      int n3 = source.eleTab.GetNode3(element);
       FemVector p1 = source.coordtab.GetNodeVector(n1);
       FemVector p2 = source.coordtab.GetNodeVector(n2);
       FemVector p3 = source.coordtab.GetNodeVector(n3);
@@ -2557,15 +2557,15 @@ namespace DraraLio
       int boundary31 = this.FindBoundary(source, n3, n1);
       if (boundary12 != 0)
       {
-        this.AddBoundary(boundary12, source, this.eleTab.ft(newElement), this.eleTab.M(newElement));
+        this.AddBoundary(boundary12, source, this.eleTab.GetNode1(newElement), this.eleTab.GetNode2(newElement));
       }
       if (boundary23 != 0)
       {
-        this.AddBoundary(boundary23, source, this.eleTab.M(newElement), this.eleTab.P(newElement));
+        this.AddBoundary(boundary23, source, this.eleTab.GetNode2(newElement), this.eleTab.GetNode3(newElement));
       }
       if (boundary31 != 0)
       {
-        this.AddBoundary(boundary31, source, this.eleTab.P(newElement), this.eleTab.ft(newElement));
+        this.AddBoundary(boundary31, source, this.eleTab.GetNode3(newElement), this.eleTab.GetNode1(newElement));
       }
     }
     private void SplitEdge(HeatConduction2D source, int elementIndex, TriangleElement element, TriangleEdge edge)
@@ -2586,15 +2586,15 @@ namespace DraraLio
       int boundary31 = this.FindBoundary(source, n3, n1);
       if (boundary12 != 0)
       {
-        this.AddSplitBoundary(boundary12, source, this.eleTab.ft(element1), this.eleTab.M(element1), this.eleTab.ft(element2), this.eleTab.M(element2));
+        this.AddSplitBoundary(boundary12, source, this.eleTab.GetNode1(element1), this.eleTab.GetNode2(element1), this.eleTab.GetNode1(element2), this.eleTab.GetNode2(element2));
       }
       if (boundary23 != 0)
       {
-        this.AddBoundary(boundary23, source, this.eleTab.M(element2), this.eleTab.P(element2));
+        this.AddBoundary(boundary23, source, this.eleTab.GetNode2(element2), this.eleTab.GetNode3(element2));
       }
       if (boundary31 != 0)
       {
-        this.AddBoundary(boundary31, source, this.eleTab.P(element1), this.eleTab.ft(element1));
+        this.AddBoundary(boundary31, source, this.eleTab.GetNode3(element1), this.eleTab.GetNode1(element1));
       }
     }
 
@@ -2640,7 +2640,7 @@ namespace DraraLio
             value = qe;
           }
         }
-        source.eleTab.L(element, (object)value);
+        source.eleTab.SetTag(element, (object)value);
         element++;
       }
       // The share of the flow range that is refined grows per pass: fraction 0.65, 0.35, 0.05,
@@ -2693,7 +2693,7 @@ namespace DraraLio
         {
           double value = deltaT;
 
-          source.eleTab.L(element, (object)value);
+          source.eleTab.SetTag(element, (object)value);
         }
         element++;
       }
@@ -2741,7 +2741,7 @@ namespace DraraLio
     private bool RefineByFlow(HeatConduction2D source, int maxNodes, double fraction)
     {
       this.coordtab.Allocate(source.coordtab.CntNodes * 4);
-      this.eleTab.L(source.eleTab.CntElements * 4);
+      this.eleTab.Allocate(source.eleTab.CntElements * 4);
       this.boundaryTable.Allocate(source.boundaryTable.CntBlocks * 3);
       this.eleTab.CntElements = 0;
       this.coordtab.CntNodes = 0;
@@ -2764,13 +2764,13 @@ namespace DraraLio
       List<TriangleElement> elements = new List<TriangleElement>();
       for (int i = 1; i <= source.eleTab.CntElements; i++)
       {
-        int n1Pos = source.eleTab.ft(i);
-        int n2Pos = source.eleTab.M(i);
-        int n3Pos = source.eleTab.P(i);
+        int n1Pos = source.eleTab.GetNode1(i);
+        int n2Pos = source.eleTab.GetNode2(i);
+        int n3Pos = source.eleTab.GetNode3(i);
         FemVector hlp1 = source.coordtab.GetNodeVector(n1Pos);
         FemVector hlp2 = source.coordtab.GetNodeVector(n2Pos);
         FemVector hlp3 = source.coordtab.GetNodeVector(n3Pos);
-        double diff = (double)source.eleTab.fv(i);
+        double diff = (double)source.eleTab.GetTag(i);
         minValue = Math.Min(minValue, diff);
         maxValue = Math.Max(maxValue, diff);
         TriangleElement element = new TriangleElement(i, n1Pos, n2Pos, n3Pos, hlp1.DistanceTo(hlp2), hlp2.DistanceTo(hlp3), hlp3.DistanceTo(hlp1), diff);
@@ -2860,7 +2860,7 @@ namespace DraraLio
     private bool RefineByTemperature(HeatConduction2D source, int maxNodes, double fraction)
     {
       this.coordtab.Allocate(source.coordtab.CntNodes * 4);
-      this.eleTab.L(source.eleTab.CntElements * 4);
+      this.eleTab.Allocate(source.eleTab.CntElements * 4);
       this.boundaryTable.Allocate(source.boundaryTable.CntBlocks * 3);
       this.eleTab.CntElements = 0;
       this.coordtab.CntNodes = 0;
@@ -2882,13 +2882,13 @@ namespace DraraLio
       List<TriangleElement> elements = new List<TriangleElement>();
       for (int i = 1; i <= source.eleTab.CntElements; i++)
       {
-        int n1Pos = source.eleTab.ft(i);
-        int n2Pos = source.eleTab.M(i);
-        int n3Pos = source.eleTab.P(i);
+        int n1Pos = source.eleTab.GetNode1(i);
+        int n2Pos = source.eleTab.GetNode2(i);
+        int n3Pos = source.eleTab.GetNode3(i);
         FemVector hlp1 = source.coordtab.GetNodeVector(n1Pos);
         FemVector hlp2 = source.coordtab.GetNodeVector(n2Pos);
         FemVector hlp3 = source.coordtab.GetNodeVector(n3Pos);
-        double diff = (double)source.eleTab.fv(i);
+        double diff = (double)source.eleTab.GetTag(i);
         minValue = Math.Min(minValue, diff);
         maxValue = Math.Max(maxValue, diff);
         TriangleElement element = new TriangleElement(i, n1Pos, n2Pos, n3Pos, hlp1.DistanceTo(hlp2), hlp2.DistanceTo(hlp3), hlp3.DistanceTo(hlp1), diff);
@@ -2978,7 +2978,7 @@ namespace DraraLio
     private void RefineByEdgeLength(HeatConduction2D source, int maxNodes)
     {
       this.coordtab.Allocate(source.coordtab.CntNodes * 4);
-      this.eleTab.L(source.eleTab.CntElements * 4);
+      this.eleTab.Allocate(source.eleTab.CntElements * 4);
       this.boundaryTable.Allocate(source.boundaryTable.CntBlocks * 3);
       this.eleTab.CntElements = 0;
       this.coordtab.CntNodes = 0;
@@ -2998,9 +2998,9 @@ namespace DraraLio
       List<TriangleElement> elements = new List<TriangleElement>();
       for (int i = 1; i <= source.eleTab.CntElements; i++)
       {
-        int n1Pos = source.eleTab.ft(i);
-        int n2Pos = source.eleTab.M(i);
-        int n3Pos = source.eleTab.P(i);
+        int n1Pos = source.eleTab.GetNode1(i);
+        int n2Pos = source.eleTab.GetNode2(i);
+        int n3Pos = source.eleTab.GetNode3(i);
         FemVector hlp1 = source.coordtab.GetNodeVector(n1Pos);
         FemVector hlp2 = source.coordtab.GetNodeVector(n2Pos);
         FemVector hlp3 = source.coordtab.GetNodeVector(n3Pos);

@@ -61,7 +61,7 @@ namespace DraraLio.Fem2DHeat
         /// Copies element data from another element table.
         /// </summary>
         /// <param name="source">Table to copy from.</param>
-        public void L(ElementTable source)
+        public void CopyFrom(ElementTable source)
         {
             already_initialized = true;
             cnt_elements = source.cnt_elements;
@@ -106,7 +106,7 @@ namespace DraraLio.Fem2DHeat
         /// Allocates the element table arrays.
         /// </summary>
         /// <param name="cnt_elements"></param>
-        public void L(int cnt_elements)
+        public void Allocate(int cnt_elements)
         {
             // Repeated Allocate calls are ignored.
             if (already_initialized)
@@ -137,7 +137,7 @@ namespace DraraLio.Fem2DHeat
         /// Computes the bandwidth of the stiffness matrix.
         /// </summary>
         /// <returns></returns>
-        public int L()
+        public int ComputeBandwidth()
         {
             // Find maximal bandwidth
             int a = 0, num1 = 0, num2 = 0, num3 = 0, num4 = 0, bandwidth = 0;
@@ -174,7 +174,7 @@ namespace DraraLio.Fem2DHeat
         /// <summary>
         /// Adds a triangle to the element table.
         /// </summary>
-        public void L(int num, int node1, int node2, int node3)
+        public void AddTriangle(int num, int node1, int node2, int node3)
         {
             // This overload leaves the material, tag and refine flag unchanged.
             if (num < 1 || num > cnt_elements)
@@ -188,7 +188,7 @@ namespace DraraLio.Fem2DHeat
         /// <summary>
         /// Adds a triangle element to the element table.
         /// </summary>
-        public void L(int num, int node1, int node2, int node3, int material, bool toRefine)
+        public void AddTriangle(int num, int node1, int node2, int node3, int material, bool toRefine)
         {
             if (num < 1 || num > cnt_elements)
                 return;
@@ -203,7 +203,7 @@ namespace DraraLio.Fem2DHeat
         /// <summary>
         /// Adds a triangle element to the element table.
         /// </summary>
-        public void L(int num, int node1, int node2, int node3, int material, object tag, bool toRefine)
+        public void AddTriangle(int num, int node1, int node2, int node3, int material, object tag, bool toRefine)
         {
             if (num < 1 || num > cnt_elements)
                 return;
@@ -222,7 +222,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="triangleNumber"></param>
         /// <returns></returns>
-        public int ft(int triangleNumber)
+        public int GetNode1(int triangleNumber)
         {
             // Out-of-range triangle numbers return 0, which is not a valid 1-based node.
             if (triangleNumber < 1 || triangleNumber > cnt_elements)
@@ -236,7 +236,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="triangleNumber"></param>
         /// <returns></returns>
-        public int M(int triangleNumber)
+        public int GetNode2(int triangleNumber)
         {
             if (triangleNumber < 1 || triangleNumber > cnt_elements)
                 return 0;
@@ -249,7 +249,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="triangleNumber"></param>
         /// <returns></returns>
-        public int P(int triangleNumber)
+        public int GetNode3(int triangleNumber)
         {
             if (triangleNumber < 1 || triangleNumber > cnt_elements)
                 return 0;
@@ -262,7 +262,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="triangleNumber"></param>
         /// <returns></returns>
-        public bool fu(int triangleNumber)
+        public bool GetToRefine(int triangleNumber)
         {
             if (triangleNumber < 1 || triangleNumber > cnt_elements)
                 return false;
@@ -302,7 +302,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="triangleNumber"></param>
         /// <returns></returns>
-        public object fv(int triangleNumber)
+        public object GetTag(int triangleNumber)
         {
             // Out-of-range triangle numbers return a boxed 0, not null.
             if (triangleNumber < 1 || triangleNumber > cnt_elements)
@@ -318,7 +318,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="elementNumber"></param>
         /// <param name="tag"></param>
-        public void L(int elementNumber, object tag)
+        public void SetTag(int elementNumber, object tag)
         {
             if (elementNumber < 1 || elementNumber > cnt_elements)
                 return;
@@ -330,7 +330,7 @@ namespace DraraLio.Fem2DHeat
         /// </summary>
         /// <param name="triangleNumber"></param>
         /// <returns></returns>
-        public int T(int triangleNumber)
+        public int GetMaterial(int triangleNumber)
         {
             if (triangleNumber < 1 || triangleNumber > cnt_elements)
                 return 0;
