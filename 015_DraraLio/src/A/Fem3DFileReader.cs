@@ -79,7 +79,7 @@ namespace A
         string[] alstr = base.ReadTokens();
         int num = Convert.ToInt32(alstr[0]);
 
-        fem__.m_materials.L(num);
+        fem__.m_materials.Allocate(num);
 
         double a1 = 0;
         double b1 = 0;
@@ -90,7 +90,7 @@ namespace A
           a1 = Convert.ToDouble(alstr[1]);
           b1 = Convert.ToDouble(alstr[2]);
           c1 = Convert.ToDouble(alstr[3]);
-          fem__.m_materials.L(i, a1, b1, c1);
+          fem__.m_materials.SetMaterial(i, a1, b1, c1);
 
         }
       }

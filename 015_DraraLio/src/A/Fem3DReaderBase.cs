@@ -102,7 +102,7 @@ namespace A
         imode = Convert.ToInt32(alstr[1]);
       }
 
-      fem__.m_materials.L(nummats);
+      fem__.m_materials.Allocate(nummats);
 
       for (int i = 1; i <= nummats; i++)
       {
@@ -129,7 +129,7 @@ namespace A
           cc = b1;
         }
 
-        fem__.m_materials.L(i, a1, b1, cc);
+        fem__.m_materials.SetMaterial(i, a1, b1, cc);
       }
     }
 

@@ -175,7 +175,7 @@ namespace A
                 cnt_materials = Convert.ToInt32(data1[1]);            
             
             // Sized by the triangle count, so there is one conductivity entry per triangle.
-            materials.L(cnt_triangles);            
+            materials.Allocate(cnt_triangles);            
             for(int a=1; a <= cnt_triangles; a++)
             {
                 data1 = ReadFields(str1);
@@ -196,7 +196,7 @@ namespace A
                     p = Convert.ToDouble(data1[1]);
                     S = Convert.ToDouble(data1[2]);
                 }
-                materials.M(a , p, S);               
+                materials.SetMaterial(a , p, S);               
             }
         }
 

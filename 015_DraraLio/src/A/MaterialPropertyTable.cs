@@ -32,7 +32,7 @@ namespace A
 		/// Copies material properties from another material source.
 		/// </summary>
 		/// <param name="matsrc">Material to copy from.</param>
-		public void L(MaterialPropertyTable matsrc) 
+		public void CopyFrom(MaterialPropertyTable matsrc) 
 		{
 			// Marks the table as filled so a later Allocate leaves the copy intact.
 			alreadyInitialized = true;
@@ -55,7 +55,7 @@ namespace A
 		/// Allocates memory for the materials property table.
 		/// </summary>
 		/// <param name="cnt_mats">Number of material properties.</param>
-		public void L(int cnt_mats) 
+		public void Allocate(int cnt_mats) 
 		{
 			// Repeated Allocate calls are ignored and keep the first size.
 			if (alreadyInitialized)
@@ -84,7 +84,7 @@ namespace A
 		/// <param name="matIndex">The index of the material 1 ... CntMaterial.</param>
 		/// <param name="p">Value for potential P or Thermal Conductivity KX</param>
 		/// <param name="S">Value for Sigma or Thermal Conductivity KY</param>
-		public void M(int matIndex,double p, double S) 
+		public void SetMaterial(int matIndex,double p, double S) 
 		{
 			// Indices outside 1..cnt_mats are ignored, and KZ keeps its previous value.
 			if(matIndex > cnt_mats || matIndex < 1)
@@ -100,7 +100,7 @@ namespace A
 		/// <param name="par1">Value for potential P or Thermal Conductivity KX</param>
 		/// <param name="par2">Value for Sigma or Thermal Conductivity KY</param>
 		/// <param name="par3">Value for Sigma or Thermal Conductivity KZ</param>
-		public void L(int matIndex, double par1, double par2, double par3) 
+		public void SetMaterial(int matIndex, double par1, double par2, double par3) 
 		{
 			if(matIndex > cnt_mats || matIndex < 1)
 				return;
@@ -125,7 +125,7 @@ namespace A
 		/// </summary>
 		/// <param name="matID">Material number.</param>
 		/// <returns></returns>
-		public double fw(int matID)
+		public double lamYY(int matID)
 		{
             return KY[matID - 1];
 		}

@@ -225,7 +225,7 @@ namespace DraraLio
       double x3 = coordtab.GetX(nodes[3]);
       double y3 = coordtab.GetY(nodes[3]);
       double lambdaX = materialtab.lamXX(material);
-      double lambdaY = materialtab.fw(material);
+      double lambdaY = materialtab.lamYY(material);
       // Twice the signed triangle area. Node order (clockwise or counterclockwise) only changes
       // the sign, and only the absolute value is used after this line.
       det_Ji = (x2 - x1) * (y3 - y1) - (y2 - y1) * (x3 - x1);
@@ -743,7 +743,7 @@ namespace DraraLio
       double y3 = coordtab.GetY(nodes[3]);
       area = 0.5 * Math.Abs((x2 - x1) * (y3 - y1) - (y2 - y1) * (x3 - x1));
       lambda = materialtab.lamXX(material);
-      double lambdaY = materialtab.fw(material);
+      double lambdaY = materialtab.lamYY(material);
       FemVector[] points = new FemVector[4];
       points[1] = new FemVector(x1, y1, vh[nodes[1]]);
       points[2] = new FemVector(x2, y2, vh[nodes[2]]);
@@ -1562,7 +1562,7 @@ namespace DraraLio
           for (int i = 1; i <= materialtab.CntMaterials; i++)
           {
             // Only one conductivity is written per material: the larger of the x and y values.
-            double dataW = Math.Max(materialtab.lamXX(i), materialtab.fw(i));
+            double dataW = Math.Max(materialtab.lamXX(i), materialtab.lamYY(i));
             string dataS = String.Format(GI.L(3574), i, dataW);
             sw.WriteLine(dataS);
           }
@@ -2354,7 +2354,7 @@ namespace DraraLio
       HeatConduction2D result = new HeatConduction2D(this.solveType);
       result.coordtab.CopyFrom(this.coordtab);
       result.eleTab.CopyFrom(this.eleTab);
-      result.materialtab.L(this.materialtab);
+      result.materialtab.CopyFrom(this.materialtab);
       result.boundaryTable.CopyFrom(this.boundaryTable);
       return result;
     }
@@ -2404,7 +2404,7 @@ namespace DraraLio
       this.coordtab.Allocate(cntNodes);
       this.eleTab.Allocate(cntElements);
       this.boundaryTable.Allocate(cntBoundarys);
-      this.materialtab.L(cntMaterials);
+      this.materialtab.Allocate(cntMaterials);
 
     }
     public void ExternStep001_InitBoundaryTable()
@@ -2418,11 +2418,11 @@ namespace DraraLio
     public void ExternStep003_SetMaterial(int i, double lambda)
     {
       // A single conductivity is stored for x, y and the third slot.
-      this.materialtab.L(i, lambda, lambda, lambda);
+      this.materialtab.SetMaterial(i, lambda, lambda, lambda);
     }
     public void ExternStep003_SetMaterial(int i, double lambdaX, double lambdaY)
     {
-      this.materialtab.L(i, lambdaX, lambdaY, 0);
+      this.materialtab.SetMaterial(i, lambdaX, lambdaY, 0);
     }
     public void ExternStep004_SetElement(int i, int n1, int n2, int n3, int matID, bool toRefine)
     {
@@ -2478,12 +2478,12 @@ namespace DraraLio
       this.eleTab.CntElements = 0;
       this.coordtab.CntNodes = 0;
       this.boundaryTable.CntBlocks = 0;
-      this.materialtab.L(source.materialtab.CntMaterials);
+      this.materialtab.Allocate(source.materialtab.CntMaterials);
       int nodeCount;
       int material = 1;
       while (material <= source.materialtab.CntMaterials)
       {
-        this.materialtab.M(material, source.materialtab.lamXX(material), source.materialtab.fw(material));
+        this.materialtab.SetMaterial(material, source.materialtab.lamXX(material), source.materialtab.lamYY(material));
         material++;
       }
       int element = 1;
@@ -2746,10 +2746,10 @@ namespace DraraLio
       this.eleTab.CntElements = 0;
       this.coordtab.CntNodes = 0;
       this.boundaryTable.CntBlocks = 0;
-      this.materialtab.L(source.materialtab.CntMaterials);
+      this.materialtab.Allocate(source.materialtab.CntMaterials);
       for (int i = 1; i <= source.materialtab.CntMaterials; i++)
       {
-        this.materialtab.M(i, source.materialtab.lamXX(i), source.materialtab.fw(i));
+        this.materialtab.SetMaterial(i, source.materialtab.lamXX(i), source.materialtab.lamYY(i));
       }
 
       // The source nodes keep their numbers, and new midpoints are appended after them.
@@ -2865,10 +2865,10 @@ namespace DraraLio
       this.eleTab.CntElements = 0;
       this.coordtab.CntNodes = 0;
       this.boundaryTable.CntBlocks = 0;
-      this.materialtab.L(source.materialtab.CntMaterials);
+      this.materialtab.Allocate(source.materialtab.CntMaterials);
       for (int i = 1; i <= source.materialtab.CntMaterials; i++)
       {
-        this.materialtab.M(i, source.materialtab.lamXX(i), source.materialtab.fw(i));
+        this.materialtab.SetMaterial(i, source.materialtab.lamXX(i), source.materialtab.lamYY(i));
       }
 
       this.coordtab.CntNodes = source.CntNodes;
@@ -2983,10 +2983,10 @@ namespace DraraLio
       this.eleTab.CntElements = 0;
       this.coordtab.CntNodes = 0;
       this.boundaryTable.CntBlocks = 0;
-      this.materialtab.L(source.materialtab.CntMaterials);
+      this.materialtab.Allocate(source.materialtab.CntMaterials);
       for (int i = 1; i <= source.materialtab.CntMaterials; i++)
       {
-        this.materialtab.M(i, source.materialtab.lamXX(i), source.materialtab.fw(i));
+        this.materialtab.SetMaterial(i, source.materialtab.lamXX(i), source.materialtab.lamYY(i));
       }
 
       this.coordtab.CntNodes = source.CntNodes;

@@ -549,7 +549,7 @@ namespace DraraLio.FemTopology
             // c33 = GLT, and the off-diagonal terms are 0.
             double angle = 0.0;
             double EL = fem.m_materials.lamXX(matInd);
-            double ET = fem.m_materials.fw(matInd);
+            double ET = fem.m_materials.lamYY(matInd);
             double GLT = fem.m_materials.KZZ(matInd);
             eps[1] = 0;
             eps[2] = 0;
