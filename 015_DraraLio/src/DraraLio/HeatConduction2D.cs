@@ -1654,7 +1654,7 @@ namespace DraraLio
         // The iteration cap is at least 10000, or twice the node count. Example: 8000 nodes allow
         // 16000 iterations.
         int iterationCount = Math.Max(10000, coordtab.CntNodes * 2);
-        int en=  S.L(vh, lv, 1e-05, iterationCount, false);
+        int en=  S.Solve(vh, lv, 1e-05, iterationCount, false);
 
         this.RaiseOnCalculate(GI.L(3813), null);
 

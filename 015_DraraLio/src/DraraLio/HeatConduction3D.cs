@@ -139,7 +139,7 @@ namespace DraraLio
         }
 
         int iterationCount = Math.Max(10000, n * 2);
-        m_stiffness.L(m_force, m_forceExcitation, 1e-10, iterationCount, false);
+        m_stiffness.Solve(m_force, m_forceExcitation, 1e-10, iterationCount, false);
 
         // The flow a fixed node takes in is what its unconstrained equation lacks: K·T - f.
         foreach (int node in fixedNodeSections.Keys)

@@ -14,7 +14,7 @@ namespace DraraLio.FemMath
         {
         }
 
-        public override int L(FemVector x, FemVector b, double tolerance, int maxIterations, bool useStartValues)
+        public override int Solve(FemVector x, FemVector b, double tolerance, int maxIterations, bool useStartValues)
         {
             int n = Rows;
             // first[i]: first column of the envelope of row i; rowsEnv[i][k] holds column first[i]+k.

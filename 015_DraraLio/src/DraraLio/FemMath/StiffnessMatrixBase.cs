@@ -95,7 +95,7 @@ namespace DraraLio.FemMath
         /// Solves S·x = b. x holds the start values on entry (when useStartValues is set, else it
         /// starts from zero) and the solution on return. Returns the iterations taken.
         /// </summary>
-        public abstract int L(FemVector x, FemVector b, double tolerance, int maxIterations, bool useStartValues);
+        public abstract int Solve(FemVector x, FemVector b, double tolerance, int maxIterations, bool useStartValues);
 
         /// <summary>
         /// The columns and values of row i (1-based), sorted by column, as 1-based columns.

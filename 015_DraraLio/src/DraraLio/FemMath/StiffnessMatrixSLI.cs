@@ -13,7 +13,7 @@ namespace DraraLio.FemMath
         {
         }
 
-        public override int L(FemVector x, FemVector b, double tolerance, int maxIterations, bool useStartValues)
+        public override int Solve(FemVector x, FemVector b, double tolerance, int maxIterations, bool useStartValues)
         {
             int n = Rows;
             int[][] cols = new int[n + 1][];
