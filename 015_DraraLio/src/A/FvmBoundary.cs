@@ -4,18 +4,18 @@ using DraraLio.FVM;
 namespace A
 {
     /// <summary>
-    /// A boundary of the FVM solver, set by its IFvmBoundary calls: kind an, temperature al,
-    /// surface conductance am (1/Rs), heat flux P. ao is the boundary's direction and b_ the solver
+    /// A boundary of the FVM solver, set by its IFvmBoundary calls: Kind, Temperature, surface
+    /// Conductance (1/Rs), HeatFlux. Direction is the boundary's direction and Solver the solver
     /// it was added to.
     /// </summary>
     class FvmBoundary : IFvmBoundary, IFvmCellData
     {
-        internal FvmBoundaryKind an = FvmBoundaryKind.Adiabatic;
-        internal double al;
-        internal double am;
-        internal double P;
-        internal PointF ao;
-        internal FvmHeatSolver2D b_;
+        internal FvmBoundaryKind Kind = FvmBoundaryKind.Adiabatic;
+        internal double Temperature;
+        internal double Conductance;
+        internal double HeatFlux;
+        internal PointF Direction;
+        internal FvmHeatSolver2D Solver;
         Color m_FillColor = Color.LightGray;
 
         public FvmBoundary()
@@ -24,9 +24,9 @@ namespace A
 
         public void SetAsAdiabat()
         {
-            an = FvmBoundaryKind.Adiabatic;
-            am = 0;
-            P = 0;
+            Kind = FvmBoundaryKind.Adiabatic;
+            Conductance = 0;
+            HeatFlux = 0;
         }
 
         /// <summary>
@@ -35,23 +35,23 @@ namespace A
         /// </summary>
         public void SetAsRobin(double t, double Rs)
         {
-            al = t;
+            Temperature = t;
             if (Rs < 1e-8)
             {
-                an = FvmBoundaryKind.FixedTemperature;
-                am = 0;
+                Kind = FvmBoundaryKind.FixedTemperature;
+                Conductance = 0;
             }
             else
             {
-                an = FvmBoundaryKind.Convection;
-                am = 1 / Rs;
+                Kind = FvmBoundaryKind.Convection;
+                Conductance = 1 / Rs;
             }
         }
 
         public void SetHeatFlux(double q)
         {
-            an = FvmBoundaryKind.HeatFlux;
-            P = q;
+            Kind = FvmBoundaryKind.HeatFlux;
+            HeatFlux = q;
         }
 
         public Color FillColor { get { return m_FillColor; } set { m_FillColor = value; } }

@@ -118,22 +118,22 @@ namespace A
                             // half resistance. FvmBoundaryKind.HeatFlux imposes the flux P directly. FvmBoundaryKind.Convection adds a
                             // surface resistance 1/am in series for convection. Any other kind is
                             // adiabatic.
-                            if (bc.an == FvmBoundaryKind.FixedTemperature)
+                            if (bc.Kind == FvmBoundaryKind.FixedTemperature)
                             {
-                                westFlux = 1d / cell.bm * height * (bc.al - cell.bi);
+                                westFlux = 1d / cell.bm * height * (bc.Temperature - cell.bi);
                             }
-                            else if (bc.an == FvmBoundaryKind.HeatFlux)
+                            else if (bc.Kind == FvmBoundaryKind.HeatFlux)
                             {
                                 // An imposed flux counts as inflow on the west side, so east and
                                 // north negate it below to keep the same inward sign.
-                                westFlux = bc.P * height;
+                                westFlux = bc.HeatFlux * height;
                             }
-                            else if (bc.an == FvmBoundaryKind.Convection)
+                            else if (bc.Kind == FvmBoundaryKind.Convection)
                             {
                                 // Convection: surface resistance 1/am in series with the cell half
                                 // resistance bm. Example: am 10, bm 0.1, height 1, al - bi = 20
                                 // give 1/0.2 * 20 = 100.
-                                westFlux = 1d / (1d / bc.am + cell.bm) * height * (bc.al - cell.bi);
+                                westFlux = 1d / (1d / bc.Conductance + cell.bm) * height * (bc.Temperature - cell.bi);
                             }
                             else
                             {
@@ -148,17 +148,17 @@ namespace A
                         else if (east != null)
                         {
                             FvmBoundary bc = this.GetCellBoundary(east as HeatInterfaceCell);
-                            if (bc.an == FvmBoundaryKind.FixedTemperature)
+                            if (bc.Kind == FvmBoundaryKind.FixedTemperature)
                             {
-                                eastFlux = 1d / cell.bm * height * (cell.bi - bc.al);
+                                eastFlux = 1d / cell.bm * height * (cell.bi - bc.Temperature);
                             }
-                            else if (bc.an == FvmBoundaryKind.HeatFlux)
+                            else if (bc.Kind == FvmBoundaryKind.HeatFlux)
                             {
-                                eastFlux = -bc.P * height;
+                                eastFlux = -bc.HeatFlux * height;
                             }
-                            else if (bc.an == FvmBoundaryKind.Convection)
+                            else if (bc.Kind == FvmBoundaryKind.Convection)
                             {
-                                eastFlux = 1d / (cell.bm + 1d / bc.am) * height * (cell.bi - bc.al);
+                                eastFlux = 1d / (cell.bm + 1d / bc.Conductance) * height * (cell.bi - bc.Temperature);
                             }
                             else
                             {
@@ -173,17 +173,17 @@ namespace A
                         else if (south != null)
                         {
                             FvmBoundary bc = this.GetCellBoundary(south as HeatInterfaceCell);
-                            if (bc.an == FvmBoundaryKind.FixedTemperature)
+                            if (bc.Kind == FvmBoundaryKind.FixedTemperature)
                             {
-                                southFlux = 1d / cell.bn * width * (bc.al - cell.bi);
+                                southFlux = 1d / cell.bn * width * (bc.Temperature - cell.bi);
                             }
-                            else if (bc.an == FvmBoundaryKind.HeatFlux)
+                            else if (bc.Kind == FvmBoundaryKind.HeatFlux)
                             {
-                                southFlux = bc.P * width;
+                                southFlux = bc.HeatFlux * width;
                             }
-                            else if (bc.an == FvmBoundaryKind.Convection)
+                            else if (bc.Kind == FvmBoundaryKind.Convection)
                             {
-                                southFlux = 1d / (1d / bc.am + cell.bn) * width * (bc.al - cell.bi);
+                                southFlux = 1d / (1d / bc.Conductance + cell.bn) * width * (bc.Temperature - cell.bi);
                             }
                             else
                             {
@@ -198,17 +198,17 @@ namespace A
                         else if (north != null)
                         {
                             FvmBoundary bc = this.GetCellBoundary(north as HeatInterfaceCell);
-                            if (bc.an == FvmBoundaryKind.FixedTemperature)
+                            if (bc.Kind == FvmBoundaryKind.FixedTemperature)
                             {
-                                northFlux = 1d / cell.bn * width * (cell.bi - bc.al);
+                                northFlux = 1d / cell.bn * width * (cell.bi - bc.Temperature);
                             }
-                            else if (bc.an == FvmBoundaryKind.HeatFlux)
+                            else if (bc.Kind == FvmBoundaryKind.HeatFlux)
                             {
-                                northFlux = -bc.P * width;
+                                northFlux = -bc.HeatFlux * width;
                             }
-                            else if (bc.an == FvmBoundaryKind.Convection)
+                            else if (bc.Kind == FvmBoundaryKind.Convection)
                             {
-                                northFlux = 1d / (cell.bn + 1d / bc.am) * width * (cell.bi - bc.al);
+                                northFlux = 1d / (cell.bn + 1d / bc.Conductance) * width * (cell.bi - bc.Temperature);
                             }
                             else
                             {
@@ -550,7 +550,7 @@ namespace A
                         FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
                         // Fixed-temperature boundary row: diagonal -1 with right-hand side -al, so
                         // the equation reduces to T = al.
-                        if (bc.an == FvmBoundaryKind.FixedTemperature)
+                        if (bc.Kind == FvmBoundaryKind.FixedTemperature)
                         {
                             diag = -1d;
                         }
@@ -558,9 +558,9 @@ namespace A
                         {
                             // Convective boundary: surface conductance am·h, plus the conductance
                             // toward the one adjacent material cell, east checked first.
-                            if (bc.am > 1e-08)
+                            if (bc.Conductance > 1e-08)
                             {
-                                diag -= bc.am * height;
+                                diag -= bc.Conductance * height;
                             }
                             if (east is HeatMaterialCell)
                             {
@@ -581,7 +581,7 @@ namespace A
                         double up = 0d;
                         if (cell is HeatInterfaceCell)
                         {
-                            if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
+                            if (this.GetCellBoundary(cell as HeatInterfaceCell).Kind == FvmBoundaryKind.FixedTemperature)
                             {
                                 up = 0d;
                             }
@@ -602,7 +602,7 @@ namespace A
                         double low = 0d;
                         if (cell is HeatInterfaceCell)
                         {
-                            if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
+                            if (this.GetCellBoundary(cell as HeatInterfaceCell).Kind == FvmBoundaryKind.FixedTemperature)
                             {
                                 low = 0d;
                             }
@@ -624,13 +624,13 @@ namespace A
                     if (cell is HeatInterfaceCell)
                     {
                         FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
-                        if (bc.am > 1e-08)
+                        if (bc.Conductance > 1e-08)
                         {
-                            rhs -= bc.al * bc.am * height;
+                            rhs -= bc.Temperature * bc.Conductance * height;
                         }
                         else
                         {
-                            rhs -= bc.al;
+                            rhs -= bc.Temperature;
                         }
                     }
                     else if (timeStep > 1e-10)
@@ -726,7 +726,7 @@ namespace A
                 else if (cell is HeatInterfaceCell)
                 {
                     FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
-                    if (bc.an == FvmBoundaryKind.FixedTemperature)
+                    if (bc.Kind == FvmBoundaryKind.FixedTemperature)
                     {
                         diag = -1d;
                     }
@@ -754,9 +754,9 @@ namespace A
                             diag -= across;
                             acrossFlow -= across * material.bi;
                         }
-                        if (bc.am > 1e-08)
+                        if (bc.Conductance > 1e-08)
                         {
-                            diag -= bc.am * boundaryFace;
+                            diag -= bc.Conductance * boundaryFace;
                         }
                         if (diag == 0d)
                         {
@@ -774,7 +774,7 @@ namespace A
                     double up = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).Kind == FvmBoundaryKind.FixedTemperature)
                         {
                             up = 0d;
                         }
@@ -799,7 +799,7 @@ namespace A
                     double low = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).Kind == FvmBoundaryKind.FixedTemperature)
                         {
                             low = 0d;
                         }
@@ -826,7 +826,7 @@ namespace A
                     double toNorth = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).Kind == FvmBoundaryKind.FixedTemperature)
                         {
                             toNorth = 0d;
                         }
@@ -851,7 +851,7 @@ namespace A
                     double toSouth = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).Kind == FvmBoundaryKind.FixedTemperature)
                         {
                             toSouth = 0d;
                         }
@@ -875,13 +875,13 @@ namespace A
                 if (cell is HeatInterfaceCell)
                 {
                     FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
-                    if (bc.am > 1e-08)
+                    if (bc.Conductance > 1e-08)
                     {
-                        right -= bc.al * bc.am * boundaryFace;
+                        right -= bc.Temperature * bc.Conductance * boundaryFace;
                     }
                     else
                     {
-                        right -= bc.al;
+                        right -= bc.Temperature;
                     }
                 }
                 else if (timeStep > 1e-10)
@@ -930,15 +930,15 @@ namespace A
                 else if (cell is HeatInterfaceCell)
                 {
                     FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
-                    if (bc.an == FvmBoundaryKind.FixedTemperature)
+                    if (bc.Kind == FvmBoundaryKind.FixedTemperature)
                     {
                         diag = -1d;
                     }
                     else
                     {
-                        if (bc.am > 1e-08)
+                        if (bc.Conductance > 1e-08)
                         {
-                            diag -= bc.am * height;
+                            diag -= bc.Conductance * height;
                         }
                         if (east is HeatMaterialCell)
                         {
@@ -957,7 +957,7 @@ namespace A
                     double up = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).Kind == FvmBoundaryKind.FixedTemperature)
                         {
                             up = 0d;
                         }
@@ -978,7 +978,7 @@ namespace A
                     double low = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).Kind == FvmBoundaryKind.FixedTemperature)
                         {
                             low = 0d;
                         }
@@ -998,13 +998,13 @@ namespace A
                 if (cell is HeatInterfaceCell)
                 {
                     FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
-                    if (bc.am > 1e-08)
+                    if (bc.Conductance > 1e-08)
                     {
-                        right -= bc.al * bc.am * height;
+                        right -= bc.Temperature * bc.Conductance * height;
                     }
                     else
                     {
-                        right -= bc.al;
+                        right -= bc.Temperature;
                     }
                 }
                 else if (timeStep > 1e-10)
@@ -1049,15 +1049,15 @@ namespace A
                 else if (cell is HeatInterfaceCell)
                 {
                     FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
-                    if (bc.an == FvmBoundaryKind.FixedTemperature)
+                    if (bc.Kind == FvmBoundaryKind.FixedTemperature)
                     {
                         diag = -1d;
                     }
                     else
                     {
-                        if (bc.am > 1e-08)
+                        if (bc.Conductance > 1e-08)
                         {
-                            diag -= bc.am * width;
+                            diag -= bc.Conductance * width;
                         }
                         if (below is HeatMaterialCell)
                         {
@@ -1076,7 +1076,7 @@ namespace A
                     double up = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).Kind == FvmBoundaryKind.FixedTemperature)
                         {
                             up = 0d;
                         }
@@ -1097,7 +1097,7 @@ namespace A
                     double low = 0d;
                     if (cell is HeatInterfaceCell)
                     {
-                        if (this.GetCellBoundary(cell as HeatInterfaceCell).an == FvmBoundaryKind.FixedTemperature)
+                        if (this.GetCellBoundary(cell as HeatInterfaceCell).Kind == FvmBoundaryKind.FixedTemperature)
                         {
                             low = 0d;
                         }
@@ -1117,13 +1117,13 @@ namespace A
                 if (cell is HeatInterfaceCell)
                 {
                     FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
-                    if (bc.am > 1e-08)
+                    if (bc.Conductance > 1e-08)
                     {
-                        right -= bc.al * bc.am * width;
+                        right -= bc.Temperature * bc.Conductance * width;
                     }
                     else
                     {
-                        right -= bc.al;
+                        right -= bc.Temperature;
                     }
                 }
                 else if (timeStep > 1e-10)
@@ -1186,11 +1186,11 @@ namespace A
         public int Step004_AddBoundary(IFvmBoundary boun)
         {
             FvmBoundary b = boun as FvmBoundary;
-            b.b_ = this;
-            if (b.an != FvmBoundaryKind.HeatFlux && b.an != FvmBoundaryKind.Adiabatic)
+            b.Solver = this;
+            if (b.Kind != FvmBoundaryKind.HeatFlux && b.Kind != FvmBoundaryKind.Adiabatic)
             {
-                this.ax = Math.Min(this.ax, b.al);
-                this.ay = Math.Max(this.ay, b.al);
+                this.ax = Math.Min(this.ax, b.Temperature);
+                this.ay = Math.Max(this.ay, b.Temperature);
                 this.az = this.ay - this.ax;
             }
             this.PhysicalElements.Add(b);

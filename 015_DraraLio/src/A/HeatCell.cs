@@ -382,7 +382,7 @@ namespace A
             base.ComputeSource(solver);
             // set the element mass.
             FvmBoundary en = solver.GetCellData(this) as FvmBoundary;
-            Source = en.al;
+            Source = en.Temperature;
         }
 
         /// <summary>

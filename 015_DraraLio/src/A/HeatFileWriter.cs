@@ -164,7 +164,7 @@ namespace A
                     {
                         FvmBoundary item = m_Solver.PhysicalElements[i - 1];
                         string line = string.Format(GI.L(7966),
-                            new object[] { i, (int)item.an, item.al, item.am, item.P, item.ao.X, item.ao.Y, 0.0 });
+                            new object[] { i, (int)item.Kind, item.Temperature, item.Conductance, item.HeatFlux, item.Direction.X, item.Direction.Y, 0.0 });
                         sw.WriteLine(line);
                     }
 

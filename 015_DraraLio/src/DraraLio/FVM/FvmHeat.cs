@@ -25,7 +25,7 @@ namespace DraraLio.FVM
         public static IFvmBoundary CreateBoundary(double x, double y)
         {
             FvmBoundary boundary = new FvmBoundary();
-            boundary.ao = new PointF((float)x, (float)y);
+            boundary.Direction = new PointF((float)x, (float)y);
             return boundary;
         }
     }
