@@ -10,12 +10,12 @@ namespace A
 		/// <summary>
 		/// -1 marks an unset node; the constructor always overwrites both values.
 		/// </summary>
-		public int L = -1, M = -1;
+		public int Node1 = -1, Node2 = -1;
 
 		public NodePair(int node1, int node2)
 		{
-			this.L = node1;
-			this.M = node2;
+			this.Node1 = node1;
+			this.Node2 = node2;
 		}
 	}
 

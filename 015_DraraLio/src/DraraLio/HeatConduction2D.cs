@@ -1029,9 +1029,9 @@ namespace DraraLio
         hlpTab.CopyFrom(coordtab);
         foreach (NodePair itir in IJTab)
         {
-          if (itir.L != itir.M)
+          if (itir.Node1 != itir.Node2)
           {
-            coordtab.SetNode(itir.M, hlpTab.GetX(itir.L), hlpTab.GetY(itir.L), (byte)hlpTab.GetDirichletFlag(itir.L));
+            coordtab.SetNode(itir.Node2, hlpTab.GetX(itir.Node1), hlpTab.GetY(itir.Node1), (byte)hlpTab.GetDirichletFlag(itir.Node1));
           }
         }
         for (int i = 1; i <= eleTab.CntElements; i++)
@@ -1052,7 +1052,7 @@ namespace DraraLio
           NodePair jk2 = FindMapping(k2, IJTab);
           if (jk1 != null && jk2 != null)
           {
-            boundaryTable.T(i, jk1.M, jk2.M);
+            boundaryTable.T(i, jk1.Node2, jk2.Node2);
           }
         }
         return true;
@@ -1126,7 +1126,7 @@ namespace DraraLio
           }
           else
           {
-            edge.L = startMapping.M;
+            edge.L = startMapping.Node2;
           }
           NodePair endMapping = FindMapping(edge.M, mapping);
           if (endMapping == null)
@@ -1137,7 +1137,7 @@ namespace DraraLio
           }
           else
           {
-            edge.M = endMapping.M;
+            edge.M = endMapping.Node2;
           }
         }
         TriangleElement nextHlp = null;
@@ -1185,7 +1185,7 @@ namespace DraraLio
           NodePair found = FindMapping(edge.L, mapping);
           if (found != null)
           {
-            int distance = index - found.M;
+            int distance = index - found.Node2;
             if (distance < minDistance)
             {
               nearest = element;
@@ -1203,7 +1203,7 @@ namespace DraraLio
     {
       foreach (NodePair entry in mapping)
       {
-        if (oldIndex == entry.L)
+        if (oldIndex == entry.Node1)
         {
           return entry;
         }
