@@ -24,25 +24,25 @@ namespace A
 	/// </summary>
 	internal class TriangleEdge
 	{
-		public int L;
-		public int M;
-		public TriangleElement du;
+		public int Node1;
+		public int Node2;
+		public TriangleElement Triangle;
 		/// <summary>
 		/// Link to another edge, so edges can be chained in a list; this class never sets it.
 		/// </summary>
-		public TriangleEdge dv;
+		public TriangleEdge NeighbourEdge;
 		/// <summary>
 		/// Per-edge value; the first TriangleElement constructor takes the largest of the three as
 		/// the element size.
 		/// </summary>
-		public double dw;
+		public double Value;
 
 		public TriangleEdge(TriangleElement triangle, int node1, int node2, double value)
 		{
-			du = triangle;
-			L = node1;
-			M = node2;
-			dw = value;
+			Triangle = triangle;
+			Node1 = node1;
+			Node2 = node2;
+			Value = value;
 		}
 	}
 

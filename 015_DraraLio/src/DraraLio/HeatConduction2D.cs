@@ -980,10 +980,10 @@ namespace DraraLio
               {
                 foreach (TriangleEdge mi2 in etHlp.dy)
                 {
-                  if (mi1.L == mi2.M && mi1.M == mi2.L)
+                  if (mi1.Node1 == mi2.Node2 && mi1.Node2 == mi2.Node1)
                   {
-                    mi1.dv = mi2;
-                    mi2.dv = mi1;
+                    mi1.NeighbourEdge = mi2;
+                    mi2.NeighbourEdge = mi1;
                   }
                 }
               }
@@ -1039,7 +1039,7 @@ namespace DraraLio
           TriangleElement element = elements[i - 1];
           // The TriangleElement edges already carry the new node numbers, because NumberBoundaryRow rewrote
           // them.
-          eleTab.AddTriangle(i, element.dy[0].L, element.dy[1].L, element.dy[2].L);
+          eleTab.AddTriangle(i, element.dy[0].Node1, element.dy[1].Node1, element.dy[2].Node1);
         }
         //und die Randelementetabelle
         for (int i = 1; i <= boundaryTable.CntBlocks; i++)
@@ -1085,8 +1085,8 @@ namespace DraraLio
         {
           foreach (TriangleEdge edge in element.dy)
           {
-            start = coordtab.GetNodeVector(edge.L);
-            end = coordtab.GetNodeVector(edge.M);
+            start = coordtab.GetNodeVector(edge.Node1);
+            end = coordtab.GetNodeVector(edge.Node2);
             if (start[1] < minX + tolerance)
             {
               if (start[2] < minY + tolerance)
@@ -1116,41 +1116,41 @@ namespace DraraLio
       {
         foreach (TriangleEdge edge in current.dy)
         {
-          NodePair startMapping = FindMapping(edge.L, mapping);
+          NodePair startMapping = FindMapping(edge.Node1, mapping);
           if (startMapping == null)
           {
             newIndex = mapping.Count + 1;
-            mapping.Add(new NodePair(edge.L, newIndex));
+            mapping.Add(new NodePair(edge.Node1, newIndex));
             // The TriangleElement edge is rewritten to the new number, so its old number is gone from here on.
-            edge.L = newIndex;
+            edge.Node1 = newIndex;
           }
           else
           {
-            edge.L = startMapping.Node2;
+            edge.Node1 = startMapping.Node2;
           }
-          NodePair endMapping = FindMapping(edge.M, mapping);
+          NodePair endMapping = FindMapping(edge.Node2, mapping);
           if (endMapping == null)
           {
             newIndex = mapping.Count + 1;
-            mapping.Add(new NodePair(edge.M, newIndex));
-            edge.M = newIndex;
+            mapping.Add(new NodePair(edge.Node2, newIndex));
+            edge.Node2 = newIndex;
           }
           else
           {
-            edge.M = endMapping.Node2;
+            edge.Node2 = endMapping.Node2;
           }
         }
         TriangleElement nextHlp = null;
         foreach (TriangleEdge edge in current.dy)
         {
-          if (edge.dv != null)
+          if (edge.NeighbourEdge != null)
           {
             // Only the first unvisited neighbour is followed, so the walk is a single chain.
             // Branches are left for later passes.
-            if (remaining.Contains(edge.dv.du))
+            if (remaining.Contains(edge.NeighbourEdge.Triangle))
             {
-              nextHlp = edge.dv.du;
-              bool removed = remaining.Remove(edge.dv.du);
+              nextHlp = edge.NeighbourEdge.Triangle;
+              bool removed = remaining.Remove(edge.NeighbourEdge.Triangle);
               break;
             }
           }
@@ -1166,7 +1166,7 @@ namespace DraraLio
       {
         foreach (TriangleEdge edge in element.dy)
         {
-          if (FindMapping(edge.L, mapping) != null)
+          if (FindMapping(edge.Node1, mapping) != null)
           {
             return element;
           }
@@ -1182,7 +1182,7 @@ namespace DraraLio
       {
         foreach (TriangleEdge edge in element.dy)
         {
-          NodePair found = FindMapping(edge.L, mapping);
+          NodePair found = FindMapping(edge.Node1, mapping);
           if (found != null)
           {
             int distance = index - found.Node2;
@@ -2511,24 +2511,24 @@ namespace DraraLio
         return;
       }
       TriangleEdge longest = element.dy[0];
-      double maxLength = element.dy[0].dw;
+      double maxLength = element.dy[0].Value;
       for (int i = 1; i < 3; i++)
       {
-        if (element.dy[i].dw > maxLength)
+        if (element.dy[i].Value > maxLength)
         {
           longest = element.dy[i];
-          maxLength = element.dy[i].dw;
+          maxLength = element.dy[i].Value;
         }
       }
-      if (longest.dv == null)
+      if (longest.NeighbourEdge == null)
       {
         this.SplitEdge(source, elementIndex, element, longest);
         element.dx = -1;
       }
       else
       {
-        TriangleEdge neighbourEdge = longest.dv;
-        TriangleElement neighbour = neighbourEdge.du;
+        TriangleEdge neighbourEdge = longest.NeighbourEdge;
+        TriangleElement neighbour = neighbourEdge.Triangle;
         if (neighbour.dx < 0)
         {
           this.CopyElement(source, element.dx);
@@ -2572,9 +2572,9 @@ namespace DraraLio
     {
       // The edge after the longest one ends at the corner opposite it.
       int next = (element.L(edge) + 1) % 3;
-      int n1 = edge.L;
-      int n2 = edge.M;
-      int n3 = element.dy[next].M;
+      int n1 = edge.Node1;
+      int n2 = edge.Node2;
+      int n3 = element.dy[next].Node2;
       FemVector p1 = source.coordtab.GetNodeVector(n1);
       FemVector p2 = source.coordtab.GetNodeVector(n2);
       FemVector p3 = source.coordtab.GetNodeVector(n3);
@@ -2813,10 +2813,10 @@ namespace DraraLio
             {
               foreach (TriangleEdge otherEdge in other.dy)
               {
-                if (edge.L == otherEdge.M && edge.M == otherEdge.L)
+                if (edge.Node1 == otherEdge.Node2 && edge.Node2 == otherEdge.Node1)
                 {
-                  edge.dv = otherEdge;
-                  otherEdge.dv = edge;
+                  edge.NeighbourEdge = otherEdge;
+                  otherEdge.NeighbourEdge = edge;
                 }
               }
             }
@@ -2929,10 +2929,10 @@ namespace DraraLio
             {
               foreach (TriangleEdge otherEdge in other.dy)
               {
-                if (edge.L == otherEdge.M && edge.M == otherEdge.L)
+                if (edge.Node1 == otherEdge.Node2 && edge.Node2 == otherEdge.Node1)
                 {
-                  edge.dv = otherEdge;
-                  otherEdge.dv = edge;
+                  edge.NeighbourEdge = otherEdge;
+                  otherEdge.NeighbourEdge = edge;
                 }
               }
             }
@@ -3035,10 +3035,10 @@ namespace DraraLio
             {
               foreach (TriangleEdge otherEdge in other.dy)
               {
-                if (edge.L == otherEdge.M && edge.M == otherEdge.L)
+                if (edge.Node1 == otherEdge.Node2 && edge.Node2 == otherEdge.Node1)
                 {
-                  edge.dv = otherEdge;
-                  otherEdge.dv = edge;
+                  edge.NeighbourEdge = otherEdge;
+                  otherEdge.NeighbourEdge = edge;
                 }
               }
             }
