@@ -51,19 +51,19 @@ namespace A
 	/// </summary>
 	internal class TriangleElement
 	{
-        public int dx;
+        public int Number;
         private double size = 0.0;
 
-		public TriangleEdge[] dy = new TriangleEdge[3];
+		public TriangleEdge[] Edges = new TriangleEdge[3];
 
 		public TriangleElement(int triangleNumber, int node1, int node2, int node3, double prop1, double prop2,double prop3)
 		{
-			dx = triangleNumber;
+			Number = triangleNumber;
 
 			// Edges run node1→node2→node3→node1, so all three edges follow the same winding.
-			dy[0] = new TriangleEdge(this,node1,node2,prop1);
-			dy[1] = new TriangleEdge(this,node2,node3,prop2);
-			dy[2] = new TriangleEdge(this, node3,node1,prop3);
+			Edges[0] = new TriangleEdge(this,node1,node2,prop1);
+			Edges[1] = new TriangleEdge(this,node2,node3,prop2);
+			Edges[2] = new TriangleEdge(this, node3,node1,prop3);
 			
 			// The size is the largest edge value. For example, values 1, 3 and 2 give a size of 3.
 			size = Math.Max(prop1,prop2);
@@ -72,22 +72,22 @@ namespace A
 
 		public TriangleElement(int triangleNumber, int node1, int node2, int node3, double prop1, double prop2, double prop3, double prop4)
 		{
-			dx = triangleNumber;
-			dy[0] = new TriangleEdge(this, node1, node2, prop1);
-			dy[1] = new TriangleEdge(this, node2, node3, prop2);
-			dy[2] = new TriangleEdge(this, node3, node1, prop3);
+			Number = triangleNumber;
+			Edges[0] = new TriangleEdge(this, node1, node2, prop1);
+			Edges[1] = new TriangleEdge(this, node2, node3, prop2);
+			Edges[2] = new TriangleEdge(this, node3, node1, prop3);
 
             // Volume, Area and ElementSize share one field, so this sets all three.
             M = prop4;
 		}
 
-		public int L(TriangleEdge edge) 
+		public int IndexOf(TriangleEdge edge) 
 		{
-			for (int a= 0; a< dy.Length; a++) 
+			for (int a= 0; a< Edges.Length; a++) 
 			{
 				// Equals compares references here, so only the same edge object matches, not an
 				// edge with the same nodes.
-				if (dy[a].Equals(edge)) 
+				if (Edges[a].Equals(edge)) 
 				{
 					return a;
 				}

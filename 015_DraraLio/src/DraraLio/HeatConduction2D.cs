@@ -976,9 +976,9 @@ namespace DraraLio
             // needs a consistent node orientation across the mesh.
             if (et.Equals(etHlp) == false)
             {
-              foreach (TriangleEdge mi1 in et.dy)
+              foreach (TriangleEdge mi1 in et.Edges)
               {
-                foreach (TriangleEdge mi2 in etHlp.dy)
+                foreach (TriangleEdge mi2 in etHlp.Edges)
                 {
                   if (mi1.Node1 == mi2.Node2 && mi1.Node2 == mi2.Node1)
                   {
@@ -1039,7 +1039,7 @@ namespace DraraLio
           TriangleElement element = elements[i - 1];
           // The TriangleElement edges already carry the new node numbers, because NumberBoundaryRow rewrote
           // them.
-          eleTab.AddTriangle(i, element.dy[0].Node1, element.dy[1].Node1, element.dy[2].Node1);
+          eleTab.AddTriangle(i, element.Edges[0].Node1, element.Edges[1].Node1, element.Edges[2].Node1);
         }
         //und die Randelementetabelle
         for (int i = 1; i <= boundaryTable.CntBlocks; i++)
@@ -1083,7 +1083,7 @@ namespace DraraLio
       {
         foreach (TriangleElement element in border)
         {
-          foreach (TriangleEdge edge in element.dy)
+          foreach (TriangleEdge edge in element.Edges)
           {
             start = coordtab.GetNodeVector(edge.Node1);
             end = coordtab.GetNodeVector(edge.Node2);
@@ -1114,7 +1114,7 @@ namespace DraraLio
 
       do
       {
-        foreach (TriangleEdge edge in current.dy)
+        foreach (TriangleEdge edge in current.Edges)
         {
           NodePair startMapping = FindMapping(edge.Node1, mapping);
           if (startMapping == null)
@@ -1141,7 +1141,7 @@ namespace DraraLio
           }
         }
         TriangleElement nextHlp = null;
-        foreach (TriangleEdge edge in current.dy)
+        foreach (TriangleEdge edge in current.Edges)
         {
           if (edge.NeighbourEdge != null)
           {
@@ -1164,7 +1164,7 @@ namespace DraraLio
     {
       foreach (TriangleElement element in elements)
       {
-        foreach (TriangleEdge edge in element.dy)
+        foreach (TriangleEdge edge in element.Edges)
         {
           if (FindMapping(edge.Node1, mapping) != null)
           {
@@ -1180,7 +1180,7 @@ namespace DraraLio
       int minDistance = int.MaxValue;
       foreach (TriangleElement element in elements)
       {
-        foreach (TriangleEdge edge in element.dy)
+        foreach (TriangleEdge edge in element.Edges)
         {
           NodePair found = FindMapping(edge.Node1, mapping);
           if (found != null)
@@ -2505,41 +2505,41 @@ namespace DraraLio
     /// </summary>
     private void RefineLongestEdge(HeatConduction2D source, TriangleElement element)
     {
-      int elementIndex = element.dx;
+      int elementIndex = element.Number;
       if (elementIndex < 0)
       {
         return;
       }
-      TriangleEdge longest = element.dy[0];
-      double maxLength = element.dy[0].Value;
+      TriangleEdge longest = element.Edges[0];
+      double maxLength = element.Edges[0].Value;
       for (int i = 1; i < 3; i++)
       {
-        if (element.dy[i].Value > maxLength)
+        if (element.Edges[i].Value > maxLength)
         {
-          longest = element.dy[i];
-          maxLength = element.dy[i].Value;
+          longest = element.Edges[i];
+          maxLength = element.Edges[i].Value;
         }
       }
       if (longest.NeighbourEdge == null)
       {
         this.SplitEdge(source, elementIndex, element, longest);
-        element.dx = -1;
+        element.Number = -1;
       }
       else
       {
         TriangleEdge neighbourEdge = longest.NeighbourEdge;
         TriangleElement neighbour = neighbourEdge.Triangle;
-        if (neighbour.dx < 0)
+        if (neighbour.Number < 0)
         {
-          this.CopyElement(source, element.dx);
-          element.dx = -1;
+          this.CopyElement(source, element.Number);
+          element.Number = -1;
         }
         else
         {
-          this.SplitEdge(source, element.dx, element, longest);
-          this.SplitEdge(source, neighbour.dx, neighbour, neighbourEdge);
-          element.dx = -1;
-          neighbour.dx = -1;
+          this.SplitEdge(source, element.Number, element, longest);
+          this.SplitEdge(source, neighbour.Number, neighbour, neighbourEdge);
+          element.Number = -1;
+          neighbour.Number = -1;
         }
       }
     }
@@ -2571,10 +2571,10 @@ namespace DraraLio
     private void SplitEdge(HeatConduction2D source, int elementIndex, TriangleElement element, TriangleEdge edge)
     {
       // The edge after the longest one ends at the corner opposite it.
-      int next = (element.L(edge) + 1) % 3;
+      int next = (element.IndexOf(edge) + 1) % 3;
       int n1 = edge.Node1;
       int n2 = edge.Node2;
-      int n3 = element.dy[next].Node2;
+      int n3 = element.Edges[next].Node2;
       FemVector p1 = source.coordtab.GetNodeVector(n1);
       FemVector p2 = source.coordtab.GetNodeVector(n2);
       FemVector p3 = source.coordtab.GetNodeVector(n3);
@@ -2809,9 +2809,9 @@ namespace DraraLio
         {
           if (element.Equals(other) == false)
           {
-            foreach (TriangleEdge edge in element.dy)
+            foreach (TriangleEdge edge in element.Edges)
             {
-              foreach (TriangleEdge otherEdge in other.dy)
+              foreach (TriangleEdge otherEdge in other.Edges)
               {
                 if (edge.Node1 == otherEdge.Node2 && edge.Node2 == otherEdge.Node1)
                 {
@@ -2844,7 +2844,7 @@ namespace DraraLio
       {
         for (int i = 0; i < elements.Count; i++)
         {
-          int elementIndex = elements[i].dx;
+          int elementIndex = elements[i].Number;
           if (elementIndex > 0)
           {
             this.CopyElement(source, elementIndex);
@@ -2925,9 +2925,9 @@ namespace DraraLio
         {
           if (element.Equals(other) == false)
           {
-            foreach (TriangleEdge edge in element.dy)
+            foreach (TriangleEdge edge in element.Edges)
             {
-              foreach (TriangleEdge otherEdge in other.dy)
+              foreach (TriangleEdge otherEdge in other.Edges)
               {
                 if (edge.Node1 == otherEdge.Node2 && edge.Node2 == otherEdge.Node1)
                 {
@@ -2959,7 +2959,7 @@ namespace DraraLio
       {
         for (int i = 0; i < elements.Count; i++)
         {
-          int elementIndex = elements[i].dx;
+          int elementIndex = elements[i].Number;
           if (elementIndex > 0)
           {
             this.CopyElement(source, elementIndex);
@@ -3031,9 +3031,9 @@ namespace DraraLio
         {
           if (element.Equals(other) == false)
           {
-            foreach (TriangleEdge edge in element.dy)
+            foreach (TriangleEdge edge in element.Edges)
             {
-              foreach (TriangleEdge otherEdge in other.dy)
+              foreach (TriangleEdge otherEdge in other.Edges)
               {
                 if (edge.Node1 == otherEdge.Node2 && edge.Node2 == otherEdge.Node1)
                 {
@@ -3060,7 +3060,7 @@ namespace DraraLio
       {
         for (int i = 0; i < elements.Count; i++)
         {
-          int elementIndex = elements[i].dx;
+          int elementIndex = elements[i].Number;
           if (elementIndex > 0)
           {
             this.CopyElement(source, elementIndex);
