@@ -77,13 +77,13 @@ namespace Brivelin.CyMath.HiddenLine
 
 		internal VisSegList bm = new VisSegList(10);
 
-		internal double br;
+		internal double tolerance;
 
-		internal double bs;
+		internal double upperLimit;
 
-		internal double bt;
+		internal double epsilon;
 
-		internal double bu;
+		internal double depthTolerance;
 
 		internal Vector3 bv = new Vector3();
 
@@ -150,7 +150,7 @@ namespace Brivelin.CyMath.HiddenLine
 		}
 
 		/// <summary>
-		/// All four tolerances scale with the unit. Example for mm: br is 1e-7 and bu is 1e-5.
+		/// All four tolerances scale with the unit. Example for mm: tolerance is 1e-7 and depthTolerance is 1e-5.
 		/// </summary>
 		public HiddenLine(eUnitOfMeasurement unit)
 		{
@@ -174,17 +174,17 @@ namespace Brivelin.CyMath.HiddenLine
 				scale = 1.0;
 				break;
 			}
-			br = 0.0001 * scale;
-			bs = 0.9999 * scale;
-			bt = 1E-08 * scale;
-			bu = 0.01 * scale;
+			tolerance = 0.0001 * scale;
+			upperLimit = 0.9999 * scale;
+			epsilon = 1E-08 * scale;
+			depthTolerance = 0.01 * scale;
 		}
 
 		/// <summary>
-		/// Shell-sorts one coordinate axis and snaps values that lie within br of the first value
+		/// Shell-sorts one coordinate axis and snaps values that lie within tolerance of the first value
 		/// of their run to that value. It then shifts the list so the smallest value becomes 0 and
 		/// reports that smallest value through origin. indexMap maps each original index to the
-		/// sorted position of its run's first value. Example with br 1e-4: 7, 5, 5.00005 sort to 5,
+		/// sorted position of its run's first value. Example with tolerance 1e-4: 7, 5, 5.00005 sort to 5,
 		/// 5.00005, 7, snap to 5, 5, 7 and shift to 0, 0, 2 with origin 5. The map is 0→2, 1→0,
 		/// 2→0. With count 0, items[0] throws and the method returns false.
 		/// </summary>
@@ -218,8 +218,8 @@ namespace Brivelin.CyMath.HiddenLine
 				for (i = 0; i < count; i++)
 				{
 					// Runs are measured from the run's first value, not from the neighbouring
-					// value, so a chain of small steps cannot drift past br.
-					if (Math.Abs(current - items[i].Value) > br)
+					// value, so a chain of small steps cannot drift past tolerance.
+					if (Math.Abs(current - items[i].Value) > tolerance)
 					{
 						current = items[i].Value;
 						j = i;
@@ -545,7 +545,7 @@ namespace Brivelin.CyMath.HiddenLine
 		/// <summary>
 		/// Stores a direction scaled so that |x| + |y| = 1, with z scaled by the same factor.
 		/// Example: delta (3, -1, 2) has sum 4 and gives (0.75, -0.25, 0.5). A delta whose x and y
-		/// both lie within br stores a zero vector.
+		/// both lie within tolerance stores a zero vector.
 		/// </summary>
 		internal bool L(Vector3 from, Vector3 to)
 		{
@@ -553,7 +553,7 @@ namespace Brivelin.CyMath.HiddenLine
 			double absX = Math.Abs(delta.x);
 			double absY = Math.Abs(delta.y);
 			double sum = absX + absY;
-			if (absX <= br && absY <= br)
+			if (absX <= tolerance && absY <= tolerance)
 			{
 				bl.Add(new Vector3());
 			}
@@ -632,13 +632,13 @@ namespace Brivelin.CyMath.HiddenLine
 		}
 
 		/// <summary>
-		/// Intersects two lines in the xy plane. A determinant within bt means the lines are
+		/// Intersects two lines in the xy plane. A determinant within epsilon means the lines are
 		/// parallel and gives null. z is taken along the first line.
 		/// </summary>
 		private Vector3 IntersectLines(Vector3 origin, Vector3 direction, Vector3 otherOrigin, Vector3 otherDirection)
 		{
 			double determinant = direction.y * otherDirection.x - direction.x * otherDirection.y;
-			if (Math.Abs(determinant) <= bt)
+			if (Math.Abs(determinant) <= epsilon)
 			{
 				return null;
 			}
@@ -648,7 +648,7 @@ namespace Brivelin.CyMath.HiddenLine
 
 		/// <summary>
 		/// Measures the position along the larger of the x and y extents, so steep edges do not
-		/// divide by a tiny x. Results within bt of 0 or 1 snap to exactly 0 or 1.
+		/// divide by a tiny x. Results within epsilon of 0 or 1 snap to exactly 0 or 1.
 		/// </summary>
 		private double GetParameter(Vector3 start, Vector3 end, Vector3 point)
 		{
@@ -662,11 +662,11 @@ namespace Brivelin.CyMath.HiddenLine
 			{
 				t = (point.y - start.y) / delta.y;
 			}
-			if (Math.Abs(t) < bt)
+			if (Math.Abs(t) < epsilon)
 			{
 				return 0.0;
 			}
-			if (Math.Abs(t - 1.0) < bt)
+			if (Math.Abs(t - 1.0) < epsilon)
 			{
 				return 1.0;
 			}
@@ -702,12 +702,12 @@ namespace Brivelin.CyMath.HiddenLine
 
 		private bool SamePoint(Vector3 first, Vector3 second)
 		{
-			return Math.Abs(first.x - second.x) < br && Math.Abs(first.y - second.y) < br;
+			return Math.Abs(first.x - second.x) < tolerance && Math.Abs(first.y - second.y) < tolerance;
 		}
 
 		/// <summary>
 		/// enter and exit are where the segment's line crosses the face outline. If neither
-		/// crossing point lies above the face plane by more than -bu, the face cannot hide anything
+		/// crossing point lies above the face plane by more than -depthTolerance, the face cannot hide anything
 		/// here. Otherwise the part of the segment between the crossings is cut away. Depending on
 		/// where the ends fall, this shortens the segment, replaces it, marks it for removal with
 		/// Index = -1, or splits it and links the new tail after it.
@@ -719,8 +719,8 @@ namespace Brivelin.CyMath.HiddenLine
 			double upper = 1.0;
 			double enterDepth = enter.z - face.Plane.ZCoordinate(enter);
 			double exitDepth = exit.z - face.Plane.ZCoordinate(exit);
-			bool enterAbove = enterDepth > 0.0 - bu;
-			bool exitAbove = exitDepth > 0.0 - bu;
+			bool enterAbove = enterDepth > 0.0 - depthTolerance;
+			bool exitAbove = exitDepth > 0.0 - depthTolerance;
 			if (!enterAbove && !exitAbove)
 			{
 				return true;
@@ -738,7 +738,7 @@ namespace Brivelin.CyMath.HiddenLine
 			// and left untouched.
 			if (!startBehind && endBehind)
 			{
-				Vector3 pierce = face.Plane.RayIntersection(start, bl[segment.Mark], bt);
+				Vector3 pierce = face.Plane.RayIntersection(start, bl[segment.Mark], epsilon);
 				if (pierce != null)
 				{
 					endParam = GetParameter(enter, exit, pierce);
@@ -871,13 +871,13 @@ namespace Brivelin.CyMath.HiddenLine
 		}
 
 		/// <summary>
-		/// Bounding boxes are compared first, widened by br, so a segment and face that are far
+		/// Bounding boxes are compared first, widened by tolerance, so a segment and face that are far
 		/// apart cost nothing.
 		/// </summary>
 		private bool ClipSegmentByFace(bool startBehind, bool endBehind, FaceBounds face, ref Segment3 segment, ref int added)
 		{
 			Segment3 current = segment;
-			if (current.Max.x < face.Min.x - br || current.Min.x > face.Max.x + br || current.Max.y < face.Min.y - br || current.Min.y > face.Max.y + br)
+			if (current.Max.x < face.Min.x - tolerance || current.Min.x > face.Max.x + tolerance || current.Max.y < face.Min.y - tolerance || current.Min.y > face.Max.y + tolerance)
 			{
 				return true;
 			}
@@ -1006,10 +1006,10 @@ namespace Brivelin.CyMath.HiddenLine
 					Face polygon = bk[faceIndex];
 					double startDepth = current.Start.z - polygon.Plane.ZCoordinate(current.Start);
 					double endDepth = current.End.z - polygon.Plane.ZCoordinate(current.End);
-					// When both ends are below the plane by less than bu, the face is not tested
+					// When both ends are below the plane by less than depthTolerance, the face is not tested
 					// against this segment.
-					bool startBehind = startDepth < bu;
-					bool endBehind = endDepth < bu;
+					bool startBehind = startDepth < depthTolerance;
+					bool endBehind = endDepth < depthTolerance;
 					if (!startBehind || !endBehind)
 					{
 						if (!ClipSegmentByFace(startBehind, endBehind, face, ref current, ref added))
@@ -1051,7 +1051,7 @@ namespace Brivelin.CyMath.HiddenLine
 
 		/// <summary>
 		/// Only flagged edges that do not collapse to a point in xy become segments. Only opaque
-		/// faces with a plane that is not edge-on (|n.z| &gt; br) stay in the face list, because
+		/// faces with a plane that is not edge-on (|n.z| &gt; tolerance) stay in the face list, because
 		/// only those can hide edges. The new segments are then clipped against the faces of their
 		/// own group.
 		/// </summary>
@@ -1082,7 +1082,7 @@ namespace Brivelin.CyMath.HiddenLine
 						newSegmentCount++;
 					}
 				}
-				if (polygon.Plane != null && (polygon.Index & 0x10) != 0 && Math.Abs(polygon.Plane.n.z) > br)
+				if (polygon.Plane != null && (polygon.Index & 0x10) != 0 && Math.Abs(polygon.Plane.n.z) > tolerance)
 				{
 					previous = face;
 					face = previous.ct;
@@ -1192,9 +1192,9 @@ namespace Brivelin.CyMath.HiddenLine
 				}
 				for (int i = 0; i < groupStarts.Count - 1; i++)
 				{
-					// sweepX sits bu left of the group's x, so geometry that only touches the new
+					// sweepX sits depthTolerance left of the group's x, so geometry that only touches the new
 					// group is not retired too early.
-					double sweepX = bk[groupStarts[i]].GetX(0) - bu;
+					double sweepX = bk[groupStarts[i]].GetX(0) - depthTolerance;
 					NormalizeFaceStartByZ(groupStarts[i], groupStarts[i + 1]);
 					newFaceCount = groupStarts[i + 1] - groupStarts[i];
 					if (newFaceCount > 1)

@@ -301,7 +301,7 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 				double _mod = _r1.Length;
 				// A near-zero cross product means a degenerate face, which is marked by a null
 				// Plane.
-				if (_mod < this.Owner.br)
+				if (_mod < this.Owner.tolerance)
 				{
 					this.Plane = null;
 					return;
@@ -491,10 +491,10 @@ namespace Brivelin.CyMath.HiddenLine.Tools
 				m_points[i].CopyValuesFrom(_t[i].Point);
 				// permutation maps an original index to its sorted position.
 				permutation[_t[i].Index] = i;
-				// A new group starts when x moves more than bu away from the first x of the
+				// A new group starts when x moves more than depthTolerance away from the first x of the
 				// current group. Each point is then snapped to that x, so equal x values compare
 				// exactly later.
-				if (System.Math.Abs(_xtest - _t[i].Point.x) > m_parent.bu)
+				if (System.Math.Abs(_xtest - _t[i].Point.x) > m_parent.depthTolerance)
 				{
 					_xtest = _t[i].Point.x;
 					int _tmpk = groups.Add(i);
@@ -544,7 +544,7 @@ namespace Brivelin.CyMath.HiddenLine.Tools
 					// Sorting within a group only moves points inside [start, end), so the
 					// positions stay offset by start.
 					permutation[start + _t[i].Index] = start + i; // remembering the sorting permutation
-					if (System.Math.Abs(_testy - _t[i].Point.y) > m_parent.bu)
+					if (System.Math.Abs(_testy - _t[i].Point.y) > m_parent.depthTolerance)
 					{
 						_testy = _t[i].Point.y;
 					}
@@ -607,8 +607,8 @@ namespace Brivelin.CyMath.HiddenLine.Tools
 			int _tmps = _tmp.Add(m_points[0]);
 			for (int _c = 1; _c < m_points.Count; _c++)
 			{
-				if (System.Math.Abs(m_points[_c].x - _test.x) > m_parent.bu ||
-					System.Math.Abs(m_points[_c].y - _test.y) > m_parent.bu)
+				if (System.Math.Abs(m_points[_c].x - _test.x) > m_parent.depthTolerance ||
+					System.Math.Abs(m_points[_c].y - _test.y) > m_parent.depthTolerance)
 				{
 					_tmp.Add(m_points[_c]);
 					_test.CopyValuesFrom(m_points[_c]);
@@ -692,8 +692,8 @@ namespace Brivelin.CyMath.HiddenLine.Tools
 				_ee /= _mod;
 
 				// their vector product
-				if (System.Math.Abs(_ss.x * _ee.y - _ss.y * _ee.x) <= m_parent.br &&
-					_ss.x * _ee.x + _ss.y * _ee.y > m_parent.br)
+				if (System.Math.Abs(_ss.x * _ee.y - _ss.y * _ee.x) <= m_parent.tolerance &&
+					_ss.x * _ee.x + _ss.y * _ee.y > m_parent.tolerance)
 				{
 					// replace the last point
 					path[length - 1] = to;
