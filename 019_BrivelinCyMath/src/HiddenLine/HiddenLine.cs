@@ -65,17 +65,17 @@ namespace Brivelin.CyMath.HiddenLine
 
 		private int[] edgeMasks = new int[4];
 
-		internal DoubleList bh = new DoubleList(10);
+		internal DoubleList xCoordinates = new DoubleList(10);
 
-		internal DoubleList bi = new DoubleList(10);
+		internal DoubleList yCoordinates = new DoubleList(10);
 
-		internal DoubleList bj = new DoubleList(10);
+		internal DoubleList zCoordinates = new DoubleList(10);
 
-		internal FaceList bk = new FaceList(10);
+		internal FaceList faceList = new FaceList(10);
 
-		internal Vector3List bl = new Vector3List(10);
+		internal Vector3List directions = new Vector3List(10);
 
-		internal VisSegList bm = new VisSegList(10);
+		internal VisSegList visibleSegments = new VisSegList(10);
 
 		internal double tolerance;
 
@@ -85,7 +85,7 @@ namespace Brivelin.CyMath.HiddenLine
 
 		internal double depthTolerance;
 
-		internal Vector3 bv = new Vector3();
+		internal Vector3 coordinateOrigin = new Vector3();
 
 		private OnCreatePolyLinesDelegate createPolyLinesHandler;
 
@@ -253,7 +253,7 @@ namespace Brivelin.CyMath.HiddenLine
 			{
 				int i = 0;
 				int j = 0;
-				int faceCount = bk.Count;
+				int faceCount = faceList.Count;
 				int count = vertexCount;
 				int[] used = new int[count];
 				for (i = 0; i < count; i++)
@@ -265,7 +265,7 @@ namespace Brivelin.CyMath.HiddenLine
 				case Util.AxisType.XAxis:
 					for (i = 0; i < faceCount; i++)
 					{
-						Face face = bk[i];
+						Face face = faceList[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
 							face.cl[j].X = indexMap[face.cl[j].X];
@@ -276,7 +276,7 @@ namespace Brivelin.CyMath.HiddenLine
 				case Util.AxisType.YAxis:
 					for (i = 0; i < faceCount; i++)
 					{
-						Face face = bk[i];
+						Face face = faceList[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
 							face.cl[j].Y = indexMap[face.cl[j].Y];
@@ -287,7 +287,7 @@ namespace Brivelin.CyMath.HiddenLine
 				case Util.AxisType.ZAxis:
 					for (i = 0; i < faceCount; i++)
 					{
-						Face face = bk[i];
+						Face face = faceList[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
 							face.cl[j].Z = indexMap[face.cl[j].Z];
@@ -310,7 +310,7 @@ namespace Brivelin.CyMath.HiddenLine
 				case Util.AxisType.XAxis:
 					for (i = 0; i < faceCount; i++)
 					{
-						Face face = bk[i];
+						Face face = faceList[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
 							face.cl[j].X = used[face.cl[j].X];
@@ -320,7 +320,7 @@ namespace Brivelin.CyMath.HiddenLine
 				case Util.AxisType.YAxis:
 					for (i = 0; i < faceCount; i++)
 					{
-						Face face = bk[i];
+						Face face = faceList[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
 							face.cl[j].Y = used[face.cl[j].Y];
@@ -330,7 +330,7 @@ namespace Brivelin.CyMath.HiddenLine
 				case Util.AxisType.ZAxis:
 					for (i = 0; i < faceCount; i++)
 					{
-						Face face = bk[i];
+						Face face = faceList[i];
 						for (j = 0; j < face.cl.Length; j++)
 						{
 							face.cl[j].Z = used[face.cl[j].Z];
@@ -364,9 +364,9 @@ namespace Brivelin.CyMath.HiddenLine
 				int faceIndex = 0;
 				VertexIndex[] corners = new VertexIndex[4];
 				VertexIndex lowest = new VertexIndex(0);
-				for (faceIndex = 0; faceIndex < bk.Count; faceIndex++)
+				for (faceIndex = 0; faceIndex < faceList.Count; faceIndex++)
 				{
-					Face face = bk[faceIndex];
+					Face face = faceList[faceIndex];
 					for (i = 0; i < face.cl.Length; i++)
 					{
 						corners[i] = new VertexIndex(face.cl[i]);
@@ -425,7 +425,7 @@ namespace Brivelin.CyMath.HiddenLine
 				VertexIndex lowest = new VertexIndex(0);
 				for (faceIndex = first; faceIndex < end; faceIndex++)
 				{
-					Face face = bk[faceIndex];
+					Face face = faceList[faceIndex];
 					for (i = 0; i < face.cl.Length; i++)
 					{
 						corners[i] = new VertexIndex(face.cl[i]);
@@ -466,7 +466,7 @@ namespace Brivelin.CyMath.HiddenLine
 		/// <summary>
 		/// Sorts faces by the x index of their first corner. The x pass must run first so that
 		/// corner 0 is the leftmost corner. Returns the start index of each run of equal x,
-		/// followed by bk.Count as an end marker. Example: x indices 0, 0, 3 give 0, 2, 3. An empty
+		/// followed by faceList.Count as an end marker. Example: x indices 0, 0, 3 give 0, 2, 3. An empty
 		/// face list throws and returns null.
 		/// </summary>
 		private IntegerList SortFacesByX()
@@ -479,30 +479,30 @@ namespace Brivelin.CyMath.HiddenLine
 				int currentX = 0;
 				Face swap = default(Face);
 				IntegerList groupStarts = new IntegerList(10);
-				for (gap = bk.Count / 2; gap > 0; gap /= 2)
+				for (gap = faceList.Count / 2; gap > 0; gap /= 2)
 				{
-					for (i = gap; i < bk.Count; i++)
+					for (i = gap; i < faceList.Count; i++)
 					{
-						for (j = i - gap; j >= 0 && bk[j].cl[0].X > bk[j + gap].cl[0].X; j -= gap)
+						for (j = i - gap; j >= 0 && faceList[j].cl[0].X > faceList[j + gap].cl[0].X; j -= gap)
 						{
-							swap = new Face(bk[j]);
-							Face.Copy(bk[j], bk[j + gap]);
-							Face.Copy(bk[j + gap], swap);
+							swap = new Face(faceList[j]);
+							Face.Copy(faceList[j], faceList[j + gap]);
+							Face.Copy(faceList[j + gap], swap);
 						}
 					}
 				}
 				groupStarts.Add(0);
-				currentX = bk[0].cl[0].X;
-				for (i = 0; i < bk.Count; i++)
+				currentX = faceList[0].cl[0].X;
+				for (i = 0; i < faceList.Count; i++)
 				{
-					Face face = bk[i];
+					Face face = faceList[i];
 					if (face.cl[0].X > currentX)
 					{
 						currentX = face.cl[0].X;
 						groupStarts.Add(i);
 					}
 				}
-				groupStarts.Add(bk.Count);
+				groupStarts.Add(faceList.Count);
 				return groupStarts;
 			}
 			catch (Exception exception)
@@ -527,11 +527,11 @@ namespace Brivelin.CyMath.HiddenLine
 				{
 					for (i = gap; i < count; i++)
 					{
-						for (int j = i - gap + first; j >= first && bk[j].cl[0].Z > bk[j + gap].cl[0].Z; j -= gap)
+						for (int j = i - gap + first; j >= first && faceList[j].cl[0].Z > faceList[j + gap].cl[0].Z; j -= gap)
 						{
-							Face swap = new Face(bk[j]);
-							Face.Copy(bk[j], bk[j + gap]);
-							Face.Copy(bk[j + gap], swap);
+							Face swap = new Face(faceList[j]);
+							Face.Copy(faceList[j], faceList[j + gap]);
+							Face.Copy(faceList[j + gap], swap);
 						}
 					}
 				}
@@ -555,18 +555,18 @@ namespace Brivelin.CyMath.HiddenLine
 			double sum = absX + absY;
 			if (absX <= tolerance && absY <= tolerance)
 			{
-				bl.Add(new Vector3());
+				directions.Add(new Vector3());
 			}
 			else
 			{
-				bl.Add(new Vector3(delta.x / sum, delta.y / sum, delta.z / sum));
+				directions.Add(new Vector3(delta.x / sum, delta.y / sum, delta.z / sum));
 			}
 			return true;
 		}
 
 		internal Vector3 L(VertexIndex vertex)
 		{
-			return new Vector3(bh[vertex.X], bi[vertex.Y], bj[vertex.Z]);
+			return new Vector3(xCoordinates[vertex.X], yCoordinates[vertex.Y], zCoordinates[vertex.Z]);
 		}
 
 		private bool AddSegment(VertexIndex start, VertexIndex end, int faceIndex, int directionIndex)
@@ -738,7 +738,7 @@ namespace Brivelin.CyMath.HiddenLine
 			// and left untouched.
 			if (!startBehind && endBehind)
 			{
-				Vector3 pierce = face.Plane.RayIntersection(start, bl[segment.Mark], epsilon);
+				Vector3 pierce = face.Plane.RayIntersection(start, directions[segment.Mark], epsilon);
 				if (pierce != null)
 				{
 					endParam = GetParameter(enter, exit, pierce);
@@ -882,7 +882,7 @@ namespace Brivelin.CyMath.HiddenLine
 				return true;
 			}
 			Vector3 start = new Vector3(current.Start);
-			Face polygon = bk[face.FaceIndex];
+			Face polygon = faceList[face.FaceIndex];
 			int edgeCount = polygon.cl.Length;
 			int hits = 0;
 			Vector3 intersection = null;
@@ -903,7 +903,7 @@ namespace Brivelin.CyMath.HiddenLine
 				}
 				Vector3 edgeStart = polygon.GetVertex(i);
 				Vector3 edgeEnd = polygon.GetVertex(next);
-				IntersectionKind kind = IntersectEdge(start, bl[current.Mark], edgeStart, bl[face.EdgeIndices[i]], edgeEnd, out intersection);
+				IntersectionKind kind = IntersectEdge(start, directions[current.Mark], edgeStart, directions[face.EdgeIndices[i]], edgeEnd, out intersection);
 				if (kind != IntersectionKind.None)
 				{
 					hits++;
@@ -1003,7 +1003,7 @@ namespace Brivelin.CyMath.HiddenLine
 						continue;
 					}
 					added = 0;
-					Face polygon = bk[faceIndex];
+					Face polygon = faceList[faceIndex];
 					double startDepth = current.Start.z - polygon.Plane.ZCoordinate(current.Start);
 					double endDepth = current.End.z - polygon.Plane.ZCoordinate(current.End);
 					// When both ends are below the plane by less than depthTolerance, the face is not tested
@@ -1063,7 +1063,7 @@ namespace Brivelin.CyMath.HiddenLine
 			newSegmentCount = 0;
 			while (face != null)
 			{
-				Face polygon = bk[face.FaceIndex];
+				Face polygon = faceList[face.FaceIndex];
 				for (int i = 0; i < polygon.cl.Length; i++)
 				{
 					if ((edgeMasks[i] & polygon.Index) == 0)
@@ -1100,8 +1100,8 @@ namespace Brivelin.CyMath.HiddenLine
 
 		private bool EmitSegment(Segment3 segment)
 		{
-			Face face = bk[segment.Index];
-			bm.AddItem(new VisSeg(segment, face.Tag));
+			Face face = faceList[segment.Index];
+			visibleSegments.AddItem(new VisSeg(segment, face.Tag));
 			return true;
 		}
 
@@ -1194,7 +1194,7 @@ namespace Brivelin.CyMath.HiddenLine
 				{
 					// sweepX sits depthTolerance left of the group's x, so geometry that only touches the new
 					// group is not retired too early.
-					double sweepX = bk[groupStarts[i]].GetX(0) - depthTolerance;
+					double sweepX = faceList[groupStarts[i]].GetX(0) - depthTolerance;
 					NormalizeFaceStartByZ(groupStarts[i], groupStarts[i + 1]);
 					newFaceCount = groupStarts[i + 1] - groupStarts[i];
 					if (newFaceCount > 1)
@@ -1246,16 +1246,16 @@ namespace Brivelin.CyMath.HiddenLine
 			switch (axis)
 			{
 			case Util.AxisType.XAxis:
-				sorted = SortCoordinates(count, bh, indexMap, ref bv.x);
-				values = bh;
+				sorted = SortCoordinates(count, xCoordinates, indexMap, ref coordinateOrigin.x);
+				values = xCoordinates;
 				break;
 			case Util.AxisType.YAxis:
-				sorted = SortCoordinates(count, bi, indexMap, ref bv.y);
-				values = bi;
+				sorted = SortCoordinates(count, yCoordinates, indexMap, ref coordinateOrigin.y);
+				values = yCoordinates;
 				break;
 			case Util.AxisType.ZAxis:
-				sorted = SortCoordinates(count, bj, indexMap, ref bv.z);
-				values = bj;
+				sorted = SortCoordinates(count, zCoordinates, indexMap, ref coordinateOrigin.z);
+				values = zCoordinates;
 				break;
 			}
 			if (!sorted)
@@ -1269,16 +1269,16 @@ namespace Brivelin.CyMath.HiddenLine
 			switch (axis)
 			{
 			case Util.AxisType.XAxis:
-				bh.Clear();
-				bh = values;
+				xCoordinates.Clear();
+				xCoordinates = values;
 				break;
 			case Util.AxisType.YAxis:
-				bi.Clear();
-				bi = values;
+				yCoordinates.Clear();
+				yCoordinates = values;
 				break;
 			case Util.AxisType.ZAxis:
-				bj.Clear();
-				bj = values;
+				zCoordinates.Clear();
+				zCoordinates = values;
 				break;
 			}
 			return true;
@@ -1298,7 +1298,7 @@ namespace Brivelin.CyMath.HiddenLine
 			{
 				return false;
 			}
-			IEnumerator enumerator = bk.GetEnumerator();
+			IEnumerator enumerator = faceList.GetEnumerator();
 			try
 			{
 				while (enumerator.MoveNext())
@@ -1319,7 +1319,7 @@ namespace Brivelin.CyMath.HiddenLine
 		private VisSegGroupList GroupSegments()
 		{
 			VisSegGroupList groups = new VisSegGroupList(10);
-			IEnumerator enumerator = bm.GetEnumerator();
+			IEnumerator enumerator = visibleSegments.GetEnumerator();
 			try
 			{
 				while (enumerator.MoveNext())
@@ -1356,11 +1356,11 @@ namespace Brivelin.CyMath.HiddenLine
 			Poly2List poly2List = new Poly2List();
 			if (createPolyLinesHandler != null && getPolyLinesFromTagHandler != null)
 			{
-				foreach (VisSeg segment in bm)
+				foreach (VisSeg segment in visibleSegments)
 				{
 					createPolyLinesHandler(this, segment);
 				}
-				foreach (VisSeg segment in bm)
+				foreach (VisSeg segment in visibleSegments)
 				{
 					Poly2List value = getPolyLinesFromTagHandler(this, segment.Source);
 					if (value != null)
@@ -1386,10 +1386,10 @@ namespace Brivelin.CyMath.HiddenLine
 		private void Clear()
 		{
 			newSegmentCount = (activeSegmentCount = (activeFaceCount = 0));
-			bj = (bi = (bh = null));
-			bl = null;
-			bk = null;
-			bm = null;
+			zCoordinates = (yCoordinates = (xCoordinates = null));
+			directions = null;
+			faceList = null;
+			visibleSegments = null;
 		}
 
 		/// <summary>
@@ -1420,21 +1420,21 @@ namespace Brivelin.CyMath.HiddenLine
 					face.Index |= 4;
 				}
 				face.Tag = tag;
-				int count = bh.Count;
-				_ = bh.Add(p1.x * scale);
-				_ = bi.Add(p1.y * scale);
-				_ = bj.Add(p1.z * scale);
-				_ = bh.Add(p2.x * scale);
-				_ = bi.Add(p2.y * scale);
-				_ = bj.Add(p2.z * scale);
-				_ = bh.Add(p3.x * scale);
-				_ = bi.Add(p3.y * scale);
-				_ = bj.Add(p3.z * scale);
-				vertexCount = bh.Count;
+				int count = xCoordinates.Count;
+				_ = xCoordinates.Add(p1.x * scale);
+				_ = yCoordinates.Add(p1.y * scale);
+				_ = zCoordinates.Add(p1.z * scale);
+				_ = xCoordinates.Add(p2.x * scale);
+				_ = yCoordinates.Add(p2.y * scale);
+				_ = zCoordinates.Add(p2.z * scale);
+				_ = xCoordinates.Add(p3.x * scale);
+				_ = yCoordinates.Add(p3.y * scale);
+				_ = zCoordinates.Add(p3.z * scale);
+				vertexCount = xCoordinates.Count;
 				face.cl[0] = new VertexIndex(count);
 				face.cl[1] = new VertexIndex(count + 1);
 				face.cl[2] = new VertexIndex(count + 2);
-				bk.AddItem(face);
+				faceList.AddItem(face);
 				return true;
 			}
 			catch
@@ -1453,7 +1453,7 @@ namespace Brivelin.CyMath.HiddenLine
 			{
 				// Fewer than three stored x values means no triangle was added, and that gives an
 				// empty result. A sweep that emits no segment gives null instead.
-				if (bh.Count < 3)
+				if (xCoordinates.Count < 3)
 				{
 					return new Poly2List();
 				}
@@ -1465,7 +1465,7 @@ namespace Brivelin.CyMath.HiddenLine
 				{
 					return null;
 				}
-				if (bm.Count < 1)
+				if (visibleSegments.Count < 1)
 				{
 					return null;
 				}

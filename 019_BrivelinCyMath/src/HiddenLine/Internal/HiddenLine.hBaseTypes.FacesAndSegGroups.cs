@@ -262,22 +262,22 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 		{
 			// Each coordinate is looked up in its own owner array through the matching X, Y or Z
 			// index.
-			return new Brivelin.CyMath.Vector3(this.Owner.bh[this.cl[index].X], this.Owner.bi[this.cl[index].Y], this.Owner.bj[this.cl[index].Z]);
+			return new Brivelin.CyMath.Vector3(this.Owner.xCoordinates[this.cl[index].X], this.Owner.yCoordinates[this.cl[index].Y], this.Owner.zCoordinates[this.cl[index].Z]);
 		}
 
 		public double GetX(int index)
 		{
-			return this.Owner.bh[this.cl[index].X];
+			return this.Owner.xCoordinates[this.cl[index].X];
 		}
 
 		public double GetY(int index)
 		{
-			return this.Owner.bi[this.cl[index].Y];
+			return this.Owner.yCoordinates[this.cl[index].Y];
 		}
 
 		public double GetZ(int index)
 		{
-			return this.Owner.bj[this.cl[index].Z];
+			return this.Owner.zCoordinates[this.cl[index].Z];
 		}
 
 		public void ComputePlane()
@@ -289,13 +289,13 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 				// an averaged normal when the quad is not flat.
 				if (this.cl.Length == 3)
 				{
-					_v1 = new Brivelin.CyMath.Vector3(this.Owner.bh[this.cl[2].X] - this.Owner.bh[this.cl[1].X], this.Owner.bi[this.cl[2].Y] - this.Owner.bi[this.cl[1].Y], this.Owner.bj[this.cl[2].Z] - this.Owner.bj[this.cl[1].Z]);
-					_v2 = new Brivelin.CyMath.Vector3(this.Owner.bh[this.cl[0].X] - this.Owner.bh[this.cl[1].X], this.Owner.bi[this.cl[0].Y] - this.Owner.bi[this.cl[1].Y], this.Owner.bj[this.cl[0].Z] - this.Owner.bj[this.cl[1].Z]);
+					_v1 = new Brivelin.CyMath.Vector3(this.Owner.xCoordinates[this.cl[2].X] - this.Owner.xCoordinates[this.cl[1].X], this.Owner.yCoordinates[this.cl[2].Y] - this.Owner.yCoordinates[this.cl[1].Y], this.Owner.zCoordinates[this.cl[2].Z] - this.Owner.zCoordinates[this.cl[1].Z]);
+					_v2 = new Brivelin.CyMath.Vector3(this.Owner.xCoordinates[this.cl[0].X] - this.Owner.xCoordinates[this.cl[1].X], this.Owner.yCoordinates[this.cl[0].Y] - this.Owner.yCoordinates[this.cl[1].Y], this.Owner.zCoordinates[this.cl[0].Z] - this.Owner.zCoordinates[this.cl[1].Z]);
 				}
 				else
 				{
-					_v1 = new Brivelin.CyMath.Vector3(this.Owner.bh[this.cl[2].X] - this.Owner.bh[this.cl[0].X], this.Owner.bi[this.cl[2].Y] - this.Owner.bi[this.cl[0].Y], this.Owner.bj[this.cl[2].Z] - this.Owner.bj[this.cl[0].Z]);
-					_v2 = new Brivelin.CyMath.Vector3(this.Owner.bh[this.cl[3].X] - this.Owner.bh[this.cl[1].X], this.Owner.bi[this.cl[3].Y] - this.Owner.bi[this.cl[1].Y], this.Owner.bj[this.cl[3].Z] - this.Owner.bj[this.cl[1].Z]);
+					_v1 = new Brivelin.CyMath.Vector3(this.Owner.xCoordinates[this.cl[2].X] - this.Owner.xCoordinates[this.cl[0].X], this.Owner.yCoordinates[this.cl[2].Y] - this.Owner.yCoordinates[this.cl[0].Y], this.Owner.zCoordinates[this.cl[2].Z] - this.Owner.zCoordinates[this.cl[0].Z]);
+					_v2 = new Brivelin.CyMath.Vector3(this.Owner.xCoordinates[this.cl[3].X] - this.Owner.xCoordinates[this.cl[1].X], this.Owner.yCoordinates[this.cl[3].Y] - this.Owner.yCoordinates[this.cl[1].Y], this.Owner.zCoordinates[this.cl[3].Z] - this.Owner.zCoordinates[this.cl[1].Z]);
 				}
 				Brivelin.CyMath.Vector3 _r1 = Brivelin.CyMath.Vector3.CrossProduct(_v1, _v2);
 				double _mod = _r1.Length;
@@ -344,7 +344,7 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 		private void ComputeBounds()
 		{
 			// The box starts at vertex 0 and grows with each further vertex.
-			Face _fPtr = this.Owner.bk[this.FaceIndex];
+			Face _fPtr = this.Owner.faceList[this.FaceIndex];
 			this.Min.x = this.Max.x = _fPtr.GetX(0);
 			this.Min.y = this.Max.y = _fPtr.GetY(0);
 			this.Min.z = this.Max.z = _fPtr.GetZ(0);
@@ -361,7 +361,7 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 
 		private void AddEdges()
 		{
-			Face _ePtr = this.Owner.bk[this.FaceIndex];
+			Face _ePtr = this.Owner.faceList[this.FaceIndex];
 			this.EdgeIndices = new int[_ePtr.cl.Length];
 			for (int _j = 0; _j < _ePtr.cl.Length; _j++)
 			{
@@ -373,7 +373,7 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 				}
 				// Records where the edge will land in the owner's edge list before L is called.
 				// This assumes L appends exactly one item.
-				this.EdgeIndices[_j] = this.Owner.bl.Count;
+				this.EdgeIndices[_j] = this.Owner.directions.Count;
 				if (!this.Owner.L(_ePtr.GetVertex(_j), _ePtr.GetVertex(_o1)))
 				{
 					throw new System.Exception(A.QW.L(3443));
@@ -646,10 +646,10 @@ namespace Brivelin.CyMath.HiddenLine.Tools
 			// first collect points
 			foreach (Internal.VisSeg _s in Segments)
 			{
-				// Points are shifted by the owner's bv offset and take the segment's Source as
+				// Points are shifted by the owner's coordinateOrigin offset and take the segment's Source as
 				// their tag. That tag later becomes the polyline's HiddenTag.
-				int _i = m_points.Add(new Vector2(_s.Start.x + m_parent.bv.x, _s.Start.y + m_parent.bv.y, (object)_s.Source));
-				int _j = m_points.Add(new Vector2(_s.End.x + m_parent.bv.x, _s.End.y + m_parent.bv.y, (object)_s.Source));
+				int _i = m_points.Add(new Vector2(_s.Start.x + m_parent.coordinateOrigin.x, _s.Start.y + m_parent.coordinateOrigin.y, (object)_s.Source));
+				int _j = m_points.Add(new Vector2(_s.End.x + m_parent.coordinateOrigin.x, _s.End.y + m_parent.coordinateOrigin.y, (object)_s.Source));
 				m_edges.AddItem(new Internal.Edge2(m_points.Count - 2, m_points.Count - 1));
 			}
 
