@@ -547,7 +547,7 @@ namespace Brivelin.CyMath.HiddenLine
 		/// Example: delta (3, -1, 2) has sum 4 and gives (0.75, -0.25, 0.5). A delta whose x and y
 		/// both lie within tolerance stores a zero vector.
 		/// </summary>
-		internal bool L(Vector3 from, Vector3 to)
+		internal bool AddDirection(Vector3 from, Vector3 to)
 		{
 			Vector3 delta = to - from;
 			double absX = Math.Abs(delta.x);
@@ -564,7 +564,7 @@ namespace Brivelin.CyMath.HiddenLine
 			return true;
 		}
 
-		internal Vector3 L(VertexIndex vertex)
+		internal Vector3 GetVertex(VertexIndex vertex)
 		{
 			return new Vector3(xCoordinates[vertex.X], yCoordinates[vertex.Y], zCoordinates[vertex.Z]);
 		}
@@ -576,8 +576,8 @@ namespace Brivelin.CyMath.HiddenLine
 				ce = ((newSegments != null) ? newSegments : null),
 				Index = faceIndex,
 				Mark = directionIndex,
-				Start = L(start),
-				End = L(end)
+				Start = GetVertex(start),
+				End = GetVertex(end)
 			};
 			newSegments.UpdateBounds();
 			return true;

@@ -374,7 +374,7 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 				// Records where the edge will land in the owner's edge list before L is called.
 				// This assumes L appends exactly one item.
 				this.EdgeIndices[_j] = this.Owner.directions.Count;
-				if (!this.Owner.L(_ePtr.GetVertex(_j), _ePtr.GetVertex(_o1)))
+				if (!this.Owner.AddDirection(_ePtr.GetVertex(_j), _ePtr.GetVertex(_o1)))
 				{
 					throw new System.Exception(A.QW.L(3443));
 				}
