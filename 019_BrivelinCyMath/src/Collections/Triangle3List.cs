@@ -837,7 +837,7 @@ namespace Brivelin.CyMath.Collections {
 
         /// <summary>
         /// Pairs are found by scanning every other triangle j for each valid, not-yet-used triangle
-        /// i, so the work grows with Count squared. Each pair whose gu result is not null adds one
+        /// i, so the work grows with Count squared. Each pair whose CreateRectWith result is not null adds one
         /// rectangle to R, and both triangles are recorded in used. A triangle i already in used is
         /// skipped as the first member of a pair, but it can still be picked as j for a later i.
         /// The used triangles are removed from this list only after the scan ends, so indexes stay
@@ -864,11 +864,11 @@ namespace Brivelin.CyMath.Collections {
                     if (!found) {
                         for (var j = 0; j < c; j++) {
                             if (j != i) {
-                                // A pair is tried only when YL returns exactly 2. Any other result
-                                // skips the pair and never calls gu.
-                                if (this[i].YL(this[j]) == 2) {
-                                    var rj = this[i].gu(this[j]);
-                                    // A null result from gu adds nothing and marks neither
+                                // A pair is tried only when CountSharedPoints returns exactly 2. Any other result
+                                // skips the pair and never calls CreateRectWith.
+                                if (this[i].CountSharedPoints(this[j]) == 2) {
+                                    var rj = this[i].CreateRectWith(this[j]);
+                                    // A null result from CreateRectWith adds nothing and marks neither
                                     // triangle as used.
                                     if (rj != null) {
                                         var q0 = R.Add(rj);

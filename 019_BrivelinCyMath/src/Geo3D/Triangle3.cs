@@ -120,7 +120,7 @@ namespace Brivelin.CyMath.Geo3D
         /// The number of points of this triangle near equal to a point of the other
         /// (Triangle2.CountSharedPoints).
         /// </summary>
-        internal int YL(Triangle3 other)
+        internal int CountSharedPoints(Triangle3 other)
         {
             int count = 0;
             foreach (Vector3 p in new Vector3[] { p1, p2, p3 })
@@ -135,7 +135,7 @@ namespace Brivelin.CyMath.Geo3D
         /// The rectangle of this triangle and the other when both have a right angle at their
         /// unshared point, else null (Triangle2.CreateRectWith).
         /// </summary>
-        internal Rect3 gu(Triangle3 other)
+        internal Rect3 CreateRectWith(Triangle3 other)
         {
             int x = UnsharedCorner(other);
             int y = other.UnsharedCorner(this);
