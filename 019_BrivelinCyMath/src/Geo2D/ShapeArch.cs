@@ -41,13 +41,13 @@ namespace Brivelin.CyMath.Geo2D {
 
         #region Private Constants
         // number of shape segments
-        private const int L = 32;
+        private const int SegmentCount = 32;
 
         // number of shape segments per side
-        private const int M = 16;
+        private const int SegmentsPerSide = 16;
 
         // approximate minimum interval for adding vertices
-        private const double dm = 1e-3;
+        private const double MinVertexInterval = 1e-3;
         #endregion
 
         #region Constructors
@@ -288,14 +288,14 @@ namespace Brivelin.CyMath.Geo2D {
                         alpha = 2 * Math.PI - beta;
                         delta = beta / N;
                         for (int i = 0; i < N; i++) {
-                            // The dm argument is passed where a vertex may land on the previous
+                            // The MinVertexInterval argument is passed where a vertex may land on the previous
                             // one, at the arc joint and at the end point.
-                            poly.AddPoint(new Vector2(R1.x + Util.Cos(alpha) * rm, R1.y + Util.Sin(alpha) * rm), (i == 0) ? dm : 0);
+                            poly.AddPoint(new Vector2(R1.x + Util.Cos(alpha) * rm, R1.y + Util.Sin(alpha) * rm), (i == 0) ? MinVertexInterval : 0);
                             alpha += delta;
                         }
                         // This is the right springing point, which may coincide with the last arc
                         // vertex.
-                        poly.AddPoint(new Vector2(rightTop.x + this.distanceRight, leftBottom.y + rb), dm);
+                        poly.AddPoint(new Vector2(rightTop.x + this.distanceRight, leftBottom.y + rb), MinVertexInterval);
                         break;
                     }
                 }
@@ -303,8 +303,8 @@ namespace Brivelin.CyMath.Geo2D {
             if (Util.NearZero(rt)) { // flat top
                 // Flat top: the right wall runs straight up to the top edge, then across to the
                 // left.
-                poly.AddPoint(new Vector2(rightTop.x + this.distanceRight, rightTop.y), dm);
-                poly.AddPoint(new Vector2(leftBottom.x - this.distanceLeft, rightTop.y), dm);
+                poly.AddPoint(new Vector2(rightTop.x + this.distanceRight, rightTop.y), MinVertexInterval);
+                poly.AddPoint(new Vector2(leftBottom.x - this.distanceLeft, rightTop.y), MinVertexInterval);
             }
             else {
                 switch (this.archType) {
@@ -312,7 +312,7 @@ namespace Brivelin.CyMath.Geo2D {
                         double radius = 0.5 * rt + breadth * breadth / (8 * rt);
                         double arc = 2 * Util.ASin(0.5 * breadth / radius);
                         Vector2 center = new Vector2(leftBottom.x - this.distanceLeft + 0.5 * breadth, rightTop.y - radius);
-                        poly.AddPoint(new Vector2(rightTop.x + this.distanceRight, rightTop.y - rt), dm);
+                        poly.AddPoint(new Vector2(rightTop.x + this.distanceRight, rightTop.y - rt), MinVertexInterval);
                         double delta = arc / numberOfSegments;
                         // Mirrors the bottom arch: the centre lies below the top edge and the
                         // sweep is centred on 90°.
@@ -321,7 +321,7 @@ namespace Brivelin.CyMath.Geo2D {
                             poly.AddPoint(new Vector2(center.x + radius * Util.Cos(alpha), center.y + radius * Util.Sin(alpha)));
                             alpha += delta;
                         }
-                        poly.AddPoint(new Vector2(leftBottom.x - this.distanceLeft, rightTop.y - rt), dm);
+                        poly.AddPoint(new Vector2(leftBottom.x - this.distanceLeft, rightTop.y - rt), MinVertexInterval);
                         break;
                     }
                     case ArchType.ThreeCentered: {
@@ -340,7 +340,7 @@ namespace Brivelin.CyMath.Geo2D {
                         double beta = 0.5 * Math.PI - theta;
                         double delta = beta / N;
                         for (int i = 0; i < N; i++) {
-                            poly.AddPoint(new Vector2(R1.x + Util.Cos(alpha) * rr, R1.y + Util.Sin(alpha) * rr), (i == 0) ? dm : 0);
+                            poly.AddPoint(new Vector2(R1.x + Util.Cos(alpha) * rr, R1.y + Util.Sin(alpha) * rr), (i == 0) ? MinVertexInterval : 0);
                             alpha += delta;
                         }
                         alpha = 0.5 * Math.PI - theta;
@@ -357,7 +357,7 @@ namespace Brivelin.CyMath.Geo2D {
                             poly.AddPoint(new Vector2(L1.x + Util.Cos(alpha) * rr, L1.y + Util.Sin(alpha) * rr));
                             alpha += delta;
                         }
-                        poly.AddPoint(new Vector2(leftBottom.x - this.distanceLeft, rightTop.y - rt), dm);
+                        poly.AddPoint(new Vector2(leftBottom.x - this.distanceLeft, rightTop.y - rt), MinVertexInterval);
                         break;
                     }
                     case ArchType.Pointed: {
@@ -374,19 +374,19 @@ namespace Brivelin.CyMath.Geo2D {
                         double beta = (tm == 0) ? 0.5 * Math.PI : Util.Atan(rt / tm);
                         double delta = beta / N;
                         for (int i = 0; i < N; i++) {
-                            poly.AddPoint(new Vector2(ML2.x + Util.Cos(alpha) * rm, ML2.y + Util.Sin(alpha) * rm), (i == 0) ? dm : 0);
+                            poly.AddPoint(new Vector2(ML2.x + Util.Cos(alpha) * rm, ML2.y + Util.Sin(alpha) * rm), (i == 0) ? MinVertexInterval : 0);
                             alpha += delta;
                         }
                         Vector2 L1 = new Vector2(T.x + rm, T.y);
                         alpha = Math.PI - beta;
                         delta = beta / N;
                         for (int i = 0; i < N; i++) {
-                            // The last vertex can coincide with the closing springing point, so dm
+                            // The last vertex can coincide with the closing springing point, so MinVertexInterval
                             // is applied there as well.
-                            poly.AddPoint(new Vector2(L1.x + Util.Cos(alpha) * rm, L1.y + Util.Sin(alpha) * rm), (i == 0 || i == N - 1) ? dm : 0);
+                            poly.AddPoint(new Vector2(L1.x + Util.Cos(alpha) * rm, L1.y + Util.Sin(alpha) * rm), (i == 0 || i == N - 1) ? MinVertexInterval : 0);
                             alpha += delta;
                         }
-                        poly.AddPoint(new Vector2(leftBottom.x - this.distanceLeft, rightTop.y - rt), dm);
+                        poly.AddPoint(new Vector2(leftBottom.x - this.distanceLeft, rightTop.y - rt), MinVertexInterval);
                         break;
                     }
                 }
@@ -421,7 +421,7 @@ namespace Brivelin.CyMath.Geo2D {
                 // used, and it reaches past the box by the side distances.
                 if (polys != null && polys.Count == 1) {
                     if (polys[0].IsValid) {
-                        polys[0].Points.RemoveDuplicates(dm, true);
+                        polys[0].Points.RemoveDuplicates(MinVertexInterval, true);
                         this.contour.Points.AddRange(polys[0].Points);
                     }
                     else {
@@ -492,12 +492,12 @@ namespace Brivelin.CyMath.Geo2D {
         protected virtual int GetNumberOfSegments() {
             // There are 32 base segments, plus 16 for each extended side. With both sides extended
             // this gives 64, so the arcs stay as dense over the wider span.
-            int number = L;
+            int number = SegmentCount;
             if (!Util.NearZero(this.distanceLeft)) {
-                number += M;
+                number += SegmentsPerSide;
             }
             if (!Util.NearZero(this.distanceRight)) {
-                number += M;
+                number += SegmentsPerSide;
             }
             return number;
         }
