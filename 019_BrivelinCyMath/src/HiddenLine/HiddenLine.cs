@@ -573,7 +573,7 @@ namespace Brivelin.CyMath.HiddenLine
 		{
 			newSegments = new Segment3
 			{
-				ce = ((newSegments != null) ? newSegments : null),
+				Next = ((newSegments != null) ? newSegments : null),
 				Index = faceIndex,
 				Mark = directionIndex,
 				Start = GetVertex(start),
@@ -587,7 +587,7 @@ namespace Brivelin.CyMath.HiddenLine
 		{
 			Segment3 segment = new Segment3
 			{
-				ce = null,
+				Next = null,
 				Index = source.Index,
 				Mark = source.Mark,
 				Start = new Vector3(start),
@@ -782,9 +782,9 @@ namespace Brivelin.CyMath.HiddenLine
 						{
 							return false;
 						}
-						Segment3 following = segment.ce;
-						segment.ce = rest;
-						rest.ce = following;
+						Segment3 following = segment.Next;
+						segment.Next = rest;
+						rest.Next = following;
 						segment.UpdateBounds();
 					}
 					end.CopyValuesFrom(pierce);
@@ -863,9 +863,9 @@ namespace Brivelin.CyMath.HiddenLine
 				{
 					return false;
 				}
-				Segment3 followingTail = segment.ce;
-				segment.ce = tail;
-				tail.ce = followingTail;
+				Segment3 followingTail = segment.Next;
+				segment.Next = tail;
+				tail.Next = followingTail;
 			}
 			return true;
 		}
@@ -950,13 +950,13 @@ namespace Brivelin.CyMath.HiddenLine
 		{
 			if (current.Equals(head))
 			{
-				head = current.ce;
+				head = current.Next;
 				current = head;
 			}
 			else
 			{
-				previous.ce = current.ce;
-				current = previous.ce;
+				previous.Next = current.Next;
+				current = previous.Next;
 			}
 		}
 
@@ -999,7 +999,7 @@ namespace Brivelin.CyMath.HiddenLine
 					if (current.Index == faceIndex || !(current.Max.z > face.Min.z))
 					{
 						previous = current;
-						current = previous.ce;
+						current = previous.Next;
 						continue;
 					}
 					added = 0;
@@ -1028,9 +1028,9 @@ namespace Brivelin.CyMath.HiddenLine
 					// steps past it.
 					if (added != 0)
 					{
-						previous = current.ce;
+						previous = current.Next;
 					}
-					current = previous.ce;
+					current = previous.Next;
 				}
 				if (segments == null)
 				{
@@ -1166,12 +1166,12 @@ namespace Brivelin.CyMath.HiddenLine
 				else
 				{
 					previousSegment = segment;
-					segment = previousSegment.ce;
+					segment = previousSegment.Next;
 				}
 			}
 			if (previousSegment != null)
 			{
-				previousSegment.ce = newSegments;
+				previousSegment.Next = newSegments;
 			}
 			else
 			{
@@ -1217,7 +1217,7 @@ namespace Brivelin.CyMath.HiddenLine
 					activeFaceCount += newFaceCount;
 				}
 				// Segments still active after the last group are final.
-				for (Segment3 segment = activeSegments; segment != null; segment = segment.ce)
+				for (Segment3 segment = activeSegments; segment != null; segment = segment.Next)
 				{
 					if (!EmitSegment(segment))
 					{

@@ -22,7 +22,7 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 
 		public Brivelin.CyMath.Vector3 End;
 
-		public Segment3 ce;
+		public Segment3 Next;
 
 		public Segment3()
 		{
