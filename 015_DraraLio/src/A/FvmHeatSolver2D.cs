@@ -82,9 +82,9 @@ namespace A
         {
             foreach (HeatBlock row in this.rowSegments)
             {
-                for (int x = row.L; x <= row.M; x++)
+                for (int x = row.StartI; x <= row.EndI; x++)
                 {
-                    int y = row.P;
+                    int y = row.J;
                     // The four face fluxes are signed as flow in the positive axis direction.
                     // Inflow is west plus south minus east minus north, as the sum at the end of
                     // the loop shows.
@@ -237,9 +237,9 @@ namespace A
                 this.ExplicitStep(1d);
                 foreach (HeatBlock row in this.rowSegments)
                 {
-                    for (int x = row.L; x <= row.M; x++)
+                    for (int x = row.StartI; x <= row.EndI; x++)
                     {
-                        HeatMaterialCell cell = this.GetCell(x, row.P) as HeatMaterialCell;
+                        HeatMaterialCell cell = this.GetCell(x, row.J) as HeatMaterialCell;
                         if (cell != null)
                         {
                             cell.bi = cell.bj;
@@ -264,9 +264,9 @@ namespace A
                 this.ExplicitStep(factor);
                 foreach (HeatBlock row in this.rowSegments)
                 {
-                    for (int x = row.L; x <= row.M; x++)
+                    for (int x = row.StartI; x <= row.EndI; x++)
                     {
-                        HeatMaterialCell cell = this.GetCell(x, row.P) as HeatMaterialCell;
+                        HeatMaterialCell cell = this.GetCell(x, row.J) as HeatMaterialCell;
                         if (cell != null)
                         {
                             cell.bi = cell.bj;
@@ -292,7 +292,7 @@ namespace A
                 foreach (HeatBlock row in this.rowSegments)
                 {
                     TridiagonalSolver solver = new TridiagonalSolver(this.grid.Ni);
-                    int count = row.M - row.L + 1;
+                    int count = row.EndI - row.StartI + 1;
                     if (count >= 3)
                     {
                         solver.Reset(count);
@@ -312,9 +312,9 @@ namespace A
             // bj is seeded from bi before iterating.
             foreach (HeatBlock row in this.rowSegments)
             {
-                for (int x = row.L; x <= row.M; x++)
+                for (int x = row.StartI; x <= row.EndI; x++)
                 {
-                    this.GetCell(x, row.P).bj = this.GetCell(x, row.P).bi;
+                    this.GetCell(x, row.J).bj = this.GetCell(x, row.J).bi;
                 }
             }
 
@@ -325,14 +325,14 @@ namespace A
                 TridiagonalSolver solver = new TridiagonalSolver(this.grid.Ni);
                 foreach (HeatBlock row in this.rowSegments)
                 {
-                    int count = row.M - row.L + 1;
+                    int count = row.EndI - row.StartI + 1;
                     if (count >= 3)
                     {
                         solver.Reset(count);
                         this.FillRowCoefficients(row, timeStep, solver.Matrix.Lower, solver.Matrix.Diagonal, solver.Matrix.Upper, solver.Rhs);
-                        for (int x = row.L, k = 0; x <= row.M; x++, k++)
+                        for (int x = row.StartI, k = 0; x <= row.EndI; x++, k++)
                         {
-                            this.GetCell(x, row.P).bk = solver.Solution[k];
+                            this.GetCell(x, row.J).bk = solver.Solution[k];
                         }
                     }
                 }
@@ -341,15 +341,15 @@ namespace A
                 solver = new TridiagonalSolver(this.grid.Nj);
                 foreach (HeatBlock column in this.columnSegments)
                 {
-                    int count = column.M - column.L + 1;
+                    int count = column.EndI - column.StartI + 1;
                     if (count >= 3)
                     {
                         solver.Reset(count);
                         this.FillColumnCoefficients(column, timeStep, solver.Matrix.Lower, solver.Matrix.Diagonal, solver.Matrix.Upper, solver.Rhs);
                         solver.Solve();
-                        for (int y = column.L, k = 0; y <= column.M; y++, k++)
+                        for (int y = column.StartI, k = 0; y <= column.EndI; y++, k++)
                         {
-                            this.GetCell(column.P, y).bk = solver.Solution[k];
+                            this.GetCell(column.J, y).bk = solver.Solution[k];
                         }
                     }
                 }
@@ -359,9 +359,9 @@ namespace A
                 maxDelta = 0d;
                 foreach (HeatBlock row in this.rowSegments)
                 {
-                    for (int x = row.L; x <= row.M; x++)
+                    for (int x = row.StartI; x <= row.EndI; x++)
                     {
-                        HeatCell cell = this.GetCell(x, row.P);
+                        HeatCell cell = this.GetCell(x, row.J);
                         maxDelta = Math.Max(maxDelta, Math.Abs(cell.bk - cell.bi));
                     }
                 }
@@ -370,9 +370,9 @@ namespace A
                 // needs the old bi.
                 foreach (HeatBlock row in this.rowSegments)
                 {
-                    for (int x = row.L; x <= row.M; x++)
+                    for (int x = row.StartI; x <= row.EndI; x++)
                     {
-                        HeatCell cell = this.GetCell(x, row.P);
+                        HeatCell cell = this.GetCell(x, row.J);
                         cell.bi = cell.bk;
                     }
                 }
@@ -396,7 +396,7 @@ namespace A
                 foreach (HeatBlock row in this.rowSegments)
                 {
                     TridiagonalSolver solver = new TridiagonalSolver(this.grid.Ni);
-                    int count = row.M - row.L + 1;
+                    int count = row.EndI - row.StartI + 1;
                     if (count >= 3)
                     {
                         solver.Reset(count);
@@ -430,10 +430,10 @@ namespace A
 
             foreach (HeatBlock row in this.rowSegments)
             {
-                for (int x = row.L; x <= row.M; x++)
+                for (int x = row.StartI; x <= row.EndI; x++)
                 {
                     // bk holds the previous iteration's result and is the reference for maxDelta.
-                    this.GetCell(x, row.P).bk = this.GetCell(x, row.P).bi;
+                    this.GetCell(x, row.J).bk = this.GetCell(x, row.J).bi;
                 }
             }
 
@@ -450,9 +450,9 @@ namespace A
                     if (this.FillLineCoefficients('x', row, timeStep, diagonal, lower, upper, south, north, rhsX, out count))
                     {
                         TridiagonalMatrix.SolveThomas(count, lower, diagonal, upper, rhsX, resultX);
-                        for (int x = row.L, k = 0; x <= row.M; x++, k++)
+                        for (int x = row.StartI, k = 0; x <= row.EndI; x++, k++)
                         {
-                            this.GetCell(x, row.P).bj = resultX[k];
+                            this.GetCell(x, row.J).bj = resultX[k];
                         }
                     }
                 }
@@ -461,9 +461,9 @@ namespace A
                 // equations' right-hand side uses the row-updated field.
                 foreach (HeatBlock row in this.rowSegments)
                 {
-                    for (int x = row.L; x <= row.M; x++)
+                    for (int x = row.StartI; x <= row.EndI; x++)
                     {
-                        HeatCell cell = this.GetCell(x, row.P);
+                        HeatCell cell = this.GetCell(x, row.J);
                         cell.bi = cell.bj;
                     }
                 }
@@ -473,9 +473,9 @@ namespace A
                     if (this.FillLineCoefficients('y', column, timeStep, diagonal, lower, upper, south, north, rhsY, out count))
                     {
                         TridiagonalMatrix.SolveThomas(count, south, diagonal, north, rhsY, resultY);
-                        for (int y = column.L, k = 0; y <= column.M; y++, k++)
+                        for (int y = column.StartI, k = 0; y <= column.EndI; y++, k++)
                         {
-                            this.GetCell(column.P, y).bj = resultY[k];
+                            this.GetCell(column.J, y).bj = resultY[k];
                         }
                     }
                 }
@@ -485,9 +485,9 @@ namespace A
                 maxDelta = 0d;
                 foreach (HeatBlock row in this.rowSegments)
                 {
-                    for (int x = row.L; x <= row.M; x++)
+                    for (int x = row.StartI; x <= row.EndI; x++)
                     {
-                        HeatCell cell = this.GetCell(x, row.P);
+                        HeatCell cell = this.GetCell(x, row.J);
                         maxDelta = Math.Max(maxDelta, Math.Abs(cell.bk - cell.bj));
                     }
                 }
@@ -495,9 +495,9 @@ namespace A
                 // Commits the iteration and refreshes bk as the next reference.
                 foreach (HeatBlock row in this.rowSegments)
                 {
-                    for (int x = row.L; x <= row.M; x++)
+                    for (int x = row.StartI; x <= row.EndI; x++)
                     {
-                        HeatCell cell = this.GetCell(x, row.P);
+                        HeatCell cell = this.GetCell(x, row.J);
                         cell.bi = cell.bj;
                         cell.bk = cell.bj;
                     }
@@ -513,18 +513,18 @@ namespace A
         /// </summary>
         private void BuildRowSystem(double timeStep, HeatBlock row)
         {
-            int count = row.M - row.L + 1;
+            int count = row.EndI - row.StartI + 1;
             if (count < 3)
             {
                 return;
             }
             using (TridiagonalSolver solver = new TridiagonalSolver(count))
             {
-                int x = row.L;
+                int x = row.StartI;
                 int k = 0;
-                while (x <= row.M)
+                while (x <= row.EndI)
                 {
-                    int y = row.P;
+                    int y = row.J;
                     HeatCell cell = this.GetCell(x, y);
                     HeatCell west = this.GetCell(x - 1, y);
                     HeatCell east = this.GetCell(x + 1, y);
@@ -653,16 +653,16 @@ namespace A
         private bool FillLineCoefficients(char direction, HeatBlock line, double timeStep, double[] diagonal, double[] lower, double[] upper, double[] south, double[] north, double[] rhs, out int count)
         {
             int materialCells = 0;
-            count = line.M - line.L + 1;
+            count = line.EndI - line.StartI + 1;
             if (count < 3)
             {
                 return false;
             }
-            int position = line.L;
+            int position = line.StartI;
             int k = 0;
-            while (position <= line.M)
+            while (position <= line.EndI)
             {
-                int fixedIndex = line.P;
+                int fixedIndex = line.J;
                 HeatCell cell, prev, next, below, above;
                 if (direction == 'x')
                 {
@@ -904,12 +904,12 @@ namespace A
         /// </summary>
         private void FillRowCoefficients(HeatBlock row, double timeStep, double[] lower, double[] diagonal, double[] upper, double[] rhs)
         {
-            int count = row.M - row.L + 1;
-            int x = row.L;
+            int count = row.EndI - row.StartI + 1;
+            int x = row.StartI;
             int k = 0;
-            while (x <= row.M)
+            while (x <= row.EndI)
             {
-                int y = row.P;
+                int y = row.J;
                 HeatCell cell = this.GetCell(x, y);
                 HeatCell west = this.GetCell(x - 1, y);
                 HeatCell east = this.GetCell(x + 1, y);
@@ -1023,12 +1023,12 @@ namespace A
         /// </summary>
         private void FillColumnCoefficients(HeatBlock column, double timeStep, double[] lower, double[] diagonal, double[] upper, double[] rhs)
         {
-            int count = column.M - column.L + 1;
-            int y = column.L;
+            int count = column.EndI - column.StartI + 1;
+            int y = column.StartI;
             int k = 0;
-            while (y <= column.M)
+            while (y <= column.EndI)
             {
-                int x = column.P;
+                int x = column.J;
                 HeatCell cell = this.GetCell(x, y);
                 HeatCell below = this.GetCell(x, y - 1);
                 HeatCell above = this.GetCell(x, y + 1);
@@ -1260,21 +1260,21 @@ namespace A
 
             foreach (HeatBlock cell in this.columnSegments)
             {
-                if (this.GetCell(cell.P, cell.L) is HeatInterfaceCell)
+                if (this.GetCell(cell.J, cell.StartI) is HeatInterfaceCell)
                 {
-                    cx = this.GetCell(cell.P, cell.L);
-                    ix = this.GetCell(cell.P, cell.L + 1);
+                    cx = this.GetCell(cell.J, cell.StartI);
+                    ix = this.GetCell(cell.J, cell.StartI + 1);
                 }
                 else
                 {
-                    int y = cell.L - 1;
-                    int x = cell.P;
+                    int y = cell.StartI - 1;
+                    int x = cell.J;
                     // Index 0 passes this check, and GetCell then returns null for it, so a fresh
                     // HeatCell is created at the grid edge.
                     if (x < 0 || y < 0 || (x > this.grid.m_CellCountI || y > this.grid.m_CellCountJ))
                         throw new Exception(GI.L(5964) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
                     HeatCell outer = this.GetCell(x, y);
-                    ix = this.GetCell(x, cell.L);
+                    ix = this.GetCell(x, cell.StartI);
                     if (outer == null)
                         cx = new HeatCell(x, y);
                     else
@@ -1282,7 +1282,7 @@ namespace A
                 }
 
                 // A segment with T below 2 gets no inner neighbour.
-                if (cell.T < 2)
+                if (cell.CellCount < 2)
                 {
                     ix = null;
                 }
@@ -1291,26 +1291,26 @@ namespace A
 
             foreach (HeatBlock cell in this.columnSegments)
             {
-                if (this.GetCell(cell.P, cell.M) is HeatInterfaceCell)
+                if (this.GetCell(cell.J, cell.EndI) is HeatInterfaceCell)
                 {
-                    cx = this.GetCell(cell.P, cell.M);
-                    ix = this.GetCell(cell.P, cell.M - 1);
+                    cx = this.GetCell(cell.J, cell.EndI);
+                    ix = this.GetCell(cell.J, cell.EndI - 1);
                 }
                 else
                 {
-                    int y = cell.M + 1;
-                    int x = cell.P;
+                    int y = cell.EndI + 1;
+                    int x = cell.J;
                     if (x < 0 || y < 0 || (x > this.grid.m_CellCountI || y > this.grid.m_CellCountJ))
                         throw new Exception(GI.L(6015) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
                     HeatCell outer = this.GetCell(x, y);
-                    ix = this.GetCell(x, cell.M);
+                    ix = this.GetCell(x, cell.EndI);
                     if (outer == null)
                         cx = new HeatCell(x, y);
                     else
                         cx = outer;
                 }
 
-                if (cell.T < 2)
+                if (cell.CellCount < 2)
                 {
                     ix = null;
                 }
@@ -1319,26 +1319,26 @@ namespace A
 
             foreach (HeatBlock cell in this.rowSegments)
             {
-                if (this.GetCell(cell.L, cell.P) is HeatInterfaceCell)
+                if (this.GetCell(cell.StartI, cell.J) is HeatInterfaceCell)
                 {
-                    cx = this.GetCell(cell.L, cell.P);
-                    ix = this.GetCell(cell.L + 1, cell.P);
+                    cx = this.GetCell(cell.StartI, cell.J);
+                    ix = this.GetCell(cell.StartI + 1, cell.J);
                 }
                 else
                 {
-                    int x = cell.L - 1;
-                    int y = cell.P;
+                    int x = cell.StartI - 1;
+                    int y = cell.J;
                     if (x < 0 || y < 0 || (x > this.grid.m_CellCountI || y > this.grid.m_CellCountJ))
                         throw new Exception(GI.L(6054) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
                     HeatCell outer = this.GetCell(x, y);
-                    ix = this.GetCell(cell.L, y);
+                    ix = this.GetCell(cell.StartI, y);
                     if (outer == null)
                         cx = new HeatCell(x, y);
                     else
                         cx = outer;
                 }
 
-                if (cell.T < 2)
+                if (cell.CellCount < 2)
                 {
                     ix = null;
                 }
@@ -1346,26 +1346,26 @@ namespace A
             }
             foreach (HeatBlock cell in this.rowSegments)
             {
-                if (this.GetCell(cell.M, cell.P) is HeatInterfaceCell)
+                if (this.GetCell(cell.EndI, cell.J) is HeatInterfaceCell)
                 {
-                    cx = this.GetCell(cell.M, cell.P);
-                    ix = this.GetCell(cell.M - 1, cell.P);
+                    cx = this.GetCell(cell.EndI, cell.J);
+                    ix = this.GetCell(cell.EndI - 1, cell.J);
                 }
                 else
                 {
-                    int x = cell.M + 1;
-                    int y = cell.P;
+                    int x = cell.EndI + 1;
+                    int y = cell.J;
                     if (x < 0 || y < 0 || (x > this.grid.m_CellCountI || y > this.grid.m_CellCountJ))
                         throw new Exception(GI.L(6095) + x.ToString() + GI.L(6009) + y.ToString() + GI.L(6012));
                     HeatCell outer = this.GetCell(x, y);
-                    ix = this.GetCell(cell.M, y);
+                    ix = this.GetCell(cell.EndI, y);
                     if (outer == null)
                         cx = new HeatCell(x, y);
                     else
                         cx = outer;
                 }
 
-                if (cell.T < 2)
+                if (cell.CellCount < 2)
                 {
                     ix = null;
                 }
@@ -1393,23 +1393,23 @@ namespace A
                     {
                         // A fresh HeatBlock is taken to have L below zero, which marks it as not yet
                         // started.
-                        if (cell.L < 0)
+                        if (cell.StartI < 0)
                         {
-                            cell.L = j;
+                            cell.StartI = j;
                         }
-                        cell.M = j;
+                        cell.EndI = j;
                         continue;
                     }
-                    if (cell.L >= 0)
+                    if (cell.StartI >= 0)
                     {
-                        cell.P = i;
+                        cell.J = i;
                         this.rowSegments.Add(cell);
                         cell = new HeatBlock();
                     }
                 }
-                if (cell.L >= 0)
+                if (cell.StartI >= 0)
                 {
-                    cell.P = i;
+                    cell.J = i;
                     this.rowSegments.Add(cell);
                 }
             }
@@ -1421,25 +1421,25 @@ namespace A
                 {
                     if (this.GetCell(j, i) != null)
                     {
-                        if (cell.L < 0)
+                        if (cell.StartI < 0)
                         {
-                            cell.L = i;
+                            cell.StartI = i;
                         }
-                        cell.M = i;
+                        cell.EndI = i;
                     }
                     else
                     {
-                        if (cell.L >= 0)
+                        if (cell.StartI >= 0)
                         {
-                            cell.P = j;
+                            cell.J = j;
                             this.columnSegments.Add(cell);
                             cell = new HeatBlock();
                         }
                     }
                 }
-                if (cell.L >= 0)
+                if (cell.StartI >= 0)
                 {
-                    cell.P = j;
+                    cell.J = j;
                     this.columnSegments.Add(cell);
                 }
             }
@@ -1668,12 +1668,12 @@ namespace A
                 {
                     // Starts min and max from the first cell so the range does not wrongly include
                     // 0.
-                    minT = maxT = (float)this.GetCell(this.rowSegments[0].L, this.rowSegments[0].P).bi;
+                    minT = maxT = (float)this.GetCell(this.rowSegments[0].StartI, this.rowSegments[0].J).bi;
                     foreach (HeatBlock node in this.rowSegments)
                     {
-                        for (int i = node.L; i <= node.M; i++)
+                        for (int i = node.StartI; i <= node.EndI; i++)
                         {
-                            int j = node.P;
+                            int j = node.J;
                             HeatCell cell = this.GetCell(i, j);
                             if (cell != null)
                             {
@@ -1705,9 +1705,9 @@ namespace A
                 {
                     foreach (HeatBlock node in this.rowSegments)
                     {
-                        for (int i = node.L; i <= node.M; i++)
+                        for (int i = node.StartI; i <= node.EndI; i++)
                         {
-                            int j = node.P;
+                            int j = node.J;
                             HeatCell cell = this.GetCell(i, j);
                             if (cell != null)
                             {

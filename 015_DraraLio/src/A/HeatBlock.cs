@@ -59,19 +59,19 @@ namespace A
         /// <summary>
         /// Cell indices are 1-based, so a block covers StartI through EndI inclusive on row J.
         /// </summary>
-        public int L
+        public int StartI
         {
             get { return m_StartI; }
             set { m_StartI = value; }
         }
 
-        public int M
+        public int EndI
         {
             get { return m_EndI; }
             set { m_EndI = value; }
         }
 
-        public int P
+        public int J
         {
             get { return m_J; }
             set { m_J = value; }
@@ -80,7 +80,7 @@ namespace A
         /// <summary>
         /// 本数塊中包含离散单元的总个数。
         /// </summary>
-        public int T
+        public int CellCount
         {
             // Both ends are inclusive, so StartI 3 and EndI 7 give 5 cells.
             get { return m_EndI - m_StartI + 1; }

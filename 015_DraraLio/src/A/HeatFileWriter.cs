@@ -105,9 +105,9 @@ namespace A
                     // which sets the numbering in the file.
                     foreach (HeatBlock blk in m_Solver.RowSegments)
                     {
-                        for (int i = blk.L; i <= blk.M; i++)
+                        for (int i = blk.StartI; i <= blk.EndI; i++)
                         {
-                            for (int j = blk.P; j <= blk.P; j++)
+                            for (int j = blk.J; j <= blk.J; j++)
                             {
                                 HeatCell ele = m_Solver.GetCell(i, j);
                                 if (ele is HeatInterfaceCell)
