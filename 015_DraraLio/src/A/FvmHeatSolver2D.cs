@@ -74,8 +74,8 @@ namespace A
         }
 
         /// <summary>
-        /// Computes the next temperature bj of every material cell from the current temperatures
-        /// bi, without changing bi. Every cell therefore sees the same old field. Writing bi here
+        /// Computes the next temperature NextTemperature of every material cell from the current temperatures
+        /// Temperature, without changing Temperature. Every cell therefore sees the same old field. Writing Temperature here
         /// would mix old and new values within one sweep.
         /// </summary>
         private void ExplicitStep(double factor)
@@ -97,8 +97,8 @@ namespace A
                     HeatCell east = this.GetCell(x + 1, y);
                     HeatCell south = this.GetCell(x, y - 1);
                     HeatCell north = this.GetCell(x, y + 1);
-                    // Non-material cells get no update. Only HeatMaterialCell carries the half-resistances bm
-                    // and bn used below.
+                    // Non-material cells get no update. Only HeatMaterialCell carries the half-resistances HalfResistanceX
+                    // and HalfResistanceY used below.
                     if (cell != null)
                     {
                         double width = this.GetWidth(cell);
@@ -107,20 +107,20 @@ namespace A
                         if (west is HeatMaterialCell)
                         {
                             // Two half-cell resistances in series, times face length, times
-                            // temperature difference. Example: bm 0.1 and 0.3, height 0.5,
+                            // temperature difference. Example: HalfResistanceX 0.1 and 0.3, height 0.5,
                             // difference 4 give 1/0.4 * 0.5 * 4 = 5.
-                            westFlux = 1d / (cell.bm + ((HeatMaterialCell)west).bm) * height * (west.bi - cell.bi);
+                            westFlux = 1d / (cell.HalfResistanceX + ((HeatMaterialCell)west).HalfResistanceX) * height * (west.Temperature - cell.Temperature);
                         }
                         else if (west != null)
                         {
                             FvmBoundary bc = this.GetCellBoundary(west as HeatInterfaceCell);
-                            // FvmBoundaryKind.FixedTemperature uses al as a fixed face temperature with only the cell's own
-                            // half resistance. FvmBoundaryKind.HeatFlux imposes the flux P directly. FvmBoundaryKind.Convection adds a
-                            // surface resistance 1/am in series for convection. Any other kind is
+                            // FvmBoundaryKind.FixedTemperature uses bc.Temperature as a fixed face temperature with only the cell's own
+                            // half resistance. FvmBoundaryKind.HeatFlux imposes the flux HeatFlux directly. FvmBoundaryKind.Convection adds a
+                            // surface resistance 1/bc.Conductance in series for convection. Any other kind is
                             // adiabatic.
                             if (bc.Kind == FvmBoundaryKind.FixedTemperature)
                             {
-                                westFlux = 1d / cell.bm * height * (bc.Temperature - cell.bi);
+                                westFlux = 1d / cell.HalfResistanceX * height * (bc.Temperature - cell.Temperature);
                             }
                             else if (bc.Kind == FvmBoundaryKind.HeatFlux)
                             {
@@ -130,10 +130,10 @@ namespace A
                             }
                             else if (bc.Kind == FvmBoundaryKind.Convection)
                             {
-                                // Convection: surface resistance 1/am in series with the cell half
-                                // resistance bm. Example: am 10, bm 0.1, height 1, al - bi = 20
+                                // Convection: surface resistance 1/bc.Conductance in series with the cell half
+                                // resistance HalfResistanceX. Example: bc.Conductance 10, HalfResistanceX 0.1, height 1, bc.Temperature - Temperature = 20
                                 // give 1/0.2 * 20 = 100.
-                                westFlux = 1d / (1d / bc.Conductance + cell.bm) * height * (bc.Temperature - cell.bi);
+                                westFlux = 1d / (1d / bc.Conductance + cell.HalfResistanceX) * height * (bc.Temperature - cell.Temperature);
                             }
                             else
                             {
@@ -143,14 +143,14 @@ namespace A
 
                         if (east is HeatMaterialCell)
                         {
-                            eastFlux = 1d / (cell.bm + ((HeatMaterialCell)east).bm) * height * (cell.bi - east.bi);
+                            eastFlux = 1d / (cell.HalfResistanceX + ((HeatMaterialCell)east).HalfResistanceX) * height * (cell.Temperature - east.Temperature);
                         }
                         else if (east != null)
                         {
                             FvmBoundary bc = this.GetCellBoundary(east as HeatInterfaceCell);
                             if (bc.Kind == FvmBoundaryKind.FixedTemperature)
                             {
-                                eastFlux = 1d / cell.bm * height * (cell.bi - bc.Temperature);
+                                eastFlux = 1d / cell.HalfResistanceX * height * (cell.Temperature - bc.Temperature);
                             }
                             else if (bc.Kind == FvmBoundaryKind.HeatFlux)
                             {
@@ -158,7 +158,7 @@ namespace A
                             }
                             else if (bc.Kind == FvmBoundaryKind.Convection)
                             {
-                                eastFlux = 1d / (cell.bm + 1d / bc.Conductance) * height * (cell.bi - bc.Temperature);
+                                eastFlux = 1d / (cell.HalfResistanceX + 1d / bc.Conductance) * height * (cell.Temperature - bc.Temperature);
                             }
                             else
                             {
@@ -168,14 +168,14 @@ namespace A
 
                         if (south is HeatMaterialCell)
                         {
-                            southFlux = 1d / (cell.bn + ((HeatMaterialCell)south).bn) * width * (south.bi - cell.bi);
+                            southFlux = 1d / (cell.HalfResistanceY + ((HeatMaterialCell)south).HalfResistanceY) * width * (south.Temperature - cell.Temperature);
                         }
                         else if (south != null)
                         {
                             FvmBoundary bc = this.GetCellBoundary(south as HeatInterfaceCell);
                             if (bc.Kind == FvmBoundaryKind.FixedTemperature)
                             {
-                                southFlux = 1d / cell.bn * width * (bc.Temperature - cell.bi);
+                                southFlux = 1d / cell.HalfResistanceY * width * (bc.Temperature - cell.Temperature);
                             }
                             else if (bc.Kind == FvmBoundaryKind.HeatFlux)
                             {
@@ -183,7 +183,7 @@ namespace A
                             }
                             else if (bc.Kind == FvmBoundaryKind.Convection)
                             {
-                                southFlux = 1d / (1d / bc.Conductance + cell.bn) * width * (bc.Temperature - cell.bi);
+                                southFlux = 1d / (1d / bc.Conductance + cell.HalfResistanceY) * width * (bc.Temperature - cell.Temperature);
                             }
                             else
                             {
@@ -193,14 +193,14 @@ namespace A
 
                         if (north is HeatMaterialCell)
                         {
-                            northFlux = 1d / (cell.bn + ((HeatMaterialCell)north).bn) * width * (cell.bi - north.bi);
+                            northFlux = 1d / (cell.HalfResistanceY + ((HeatMaterialCell)north).HalfResistanceY) * width * (cell.Temperature - north.Temperature);
                         }
                         else if (north != null)
                         {
                             FvmBoundary bc = this.GetCellBoundary(north as HeatInterfaceCell);
                             if (bc.Kind == FvmBoundaryKind.FixedTemperature)
                             {
-                                northFlux = 1d / cell.bn * width * (cell.bi - bc.Temperature);
+                                northFlux = 1d / cell.HalfResistanceY * width * (cell.Temperature - bc.Temperature);
                             }
                             else if (bc.Kind == FvmBoundaryKind.HeatFlux)
                             {
@@ -208,7 +208,7 @@ namespace A
                             }
                             else if (bc.Kind == FvmBoundaryKind.Convection)
                             {
-                                northFlux = 1d / (cell.bn + 1d / bc.Conductance) * width * (cell.bi - bc.Temperature);
+                                northFlux = 1d / (cell.HalfResistanceY + 1d / bc.Conductance) * width * (cell.Temperature - bc.Temperature);
                             }
                             else
                             {
@@ -216,18 +216,18 @@ namespace A
                             }
                         }
 
-                        // Net inflow times factor, divided by bl below, gives the temperature
-                        // change. bl acts as the cell's heat capacity. A factor that is too large
+                        // Net inflow times factor, divided by TransientCoefficient below, gives the temperature
+                        // change. TransientCoefficient acts as the cell's heat capacity. A factor that is too large
                         // can make the explicit scheme oscillate.
                         double delta = (westFlux + southFlux - eastFlux - northFlux) * factor;
-                        cell.bj = cell.bi + delta / cell.bl;
+                        cell.NextTemperature = cell.Temperature + delta / cell.TransientCoefficient;
                     }
                 }
             }
         }
 
         /// <summary>
-        /// Runs exactly one explicit step, then copies the new temperatures into bi. Useful for
+        /// Runs exactly one explicit step, then copies the new temperatures into Temperature. Useful for
         /// watching a transient step by step.
         /// </summary>
         internal bool SolveExplicitStep()
@@ -242,7 +242,7 @@ namespace A
                         HeatMaterialCell cell = this.GetCell(x, row.J) as HeatMaterialCell;
                         if (cell != null)
                         {
-                            cell.bi = cell.bj;
+                            cell.Temperature = cell.NextTemperature;
                         }
                     }
                 }
@@ -256,7 +256,7 @@ namespace A
         /// </summary>
         internal bool SolveExplicit()
         {
-            // The copy from bj to bi must follow each full ExplicitStep so that all cells advance
+            // The copy from NextTemperature to Temperature must follow each full ExplicitStep so that all cells advance
             // from the same time level.
             for (int step = 0; step <= 10000; step++)
             {
@@ -269,7 +269,7 @@ namespace A
                         HeatMaterialCell cell = this.GetCell(x, row.J) as HeatMaterialCell;
                         if (cell != null)
                         {
-                            cell.bi = cell.bj;
+                            cell.Temperature = cell.NextTemperature;
                         }
                     }
                 }
@@ -309,12 +309,12 @@ namespace A
             double tolerance = 1e-06;
             int iteration = 1;
 
-            // bj is seeded from bi before iterating.
+            // NextTemperature is seeded from Temperature before iterating.
             foreach (HeatBlock row in this.rowSegments)
             {
                 for (int x = row.StartI; x <= row.EndI; x++)
                 {
-                    this.GetCell(x, row.J).bj = this.GetCell(x, row.J).bi;
+                    this.GetCell(x, row.J).NextTemperature = this.GetCell(x, row.J).Temperature;
                 }
             }
 
@@ -332,7 +332,7 @@ namespace A
                         this.FillRowCoefficients(row, timeStep, solver.Matrix.Lower, solver.Matrix.Diagonal, solver.Matrix.Upper, solver.Rhs);
                         for (int x = row.StartI, k = 0; x <= row.EndI; x++, k++)
                         {
-                            this.GetCell(x, row.J).bk = solver.Solution[k];
+                            this.GetCell(x, row.J).PreviousTemperature = solver.Solution[k];
                         }
                     }
                 }
@@ -349,12 +349,12 @@ namespace A
                         solver.Solve();
                         for (int y = column.StartI, k = 0; y <= column.EndI; y++, k++)
                         {
-                            this.GetCell(column.J, y).bk = solver.Solution[k];
+                            this.GetCell(column.J, y).PreviousTemperature = solver.Solution[k];
                         }
                     }
                 }
 
-                // Convergence measure: the largest absolute change of bk against the previous bi
+                // Convergence measure: the largest absolute change of PreviousTemperature against the previous Temperature
                 // over all cells in row segments.
                 maxDelta = 0d;
                 foreach (HeatBlock row in this.rowSegments)
@@ -362,18 +362,18 @@ namespace A
                     for (int x = row.StartI; x <= row.EndI; x++)
                     {
                         HeatCell cell = this.GetCell(x, row.J);
-                        maxDelta = Math.Max(maxDelta, Math.Abs(cell.bk - cell.bi));
+                        maxDelta = Math.Max(maxDelta, Math.Abs(cell.PreviousTemperature - cell.Temperature));
                     }
                 }
 
-                // bi takes the new values only after maxDelta is measured, since the measurement
-                // needs the old bi.
+                // Temperature takes the new values only after maxDelta is measured, since the measurement
+                // needs the old Temperature.
                 foreach (HeatBlock row in this.rowSegments)
                 {
                     for (int x = row.StartI; x <= row.EndI; x++)
                     {
                         HeatCell cell = this.GetCell(x, row.J);
-                        cell.bi = cell.bk;
+                        cell.Temperature = cell.PreviousTemperature;
                     }
                 }
             }
@@ -382,7 +382,7 @@ namespace A
 
         /// <summary>
         /// ADI iteration with the in-place tridiagonal routine TridiagonalMatrix.L. Each iteration solves every
-        /// row, commits the result to bi, then solves every column. Segments shorter than three
+        /// row, commits the result to Temperature, then solves every column. Segments shorter than three
         /// cells, or with no material cell, are skipped.
         /// </summary>
         internal bool SolveAdi(double timeStep)
@@ -432,8 +432,8 @@ namespace A
             {
                 for (int x = row.StartI; x <= row.EndI; x++)
                 {
-                    // bk holds the previous iteration's result and is the reference for maxDelta.
-                    this.GetCell(x, row.J).bk = this.GetCell(x, row.J).bi;
+                    // PreviousTemperature holds the previous iteration's result and is the reference for maxDelta.
+                    this.GetCell(x, row.J).PreviousTemperature = this.GetCell(x, row.J).Temperature;
                 }
             }
 
@@ -452,19 +452,19 @@ namespace A
                         TridiagonalMatrix.SolveThomas(count, lower, diagonal, upper, rhsX, resultX);
                         for (int x = row.StartI, k = 0; x <= row.EndI; x++, k++)
                         {
-                            this.GetCell(x, row.J).bj = resultX[k];
+                            this.GetCell(x, row.J).NextTemperature = resultX[k];
                         }
                     }
                 }
 
-                // Row results are committed to bi before the column sweep, so the column
+                // Row results are committed to Temperature before the column sweep, so the column
                 // equations' right-hand side uses the row-updated field.
                 foreach (HeatBlock row in this.rowSegments)
                 {
                     for (int x = row.StartI; x <= row.EndI; x++)
                     {
                         HeatCell cell = this.GetCell(x, row.J);
-                        cell.bi = cell.bj;
+                        cell.Temperature = cell.NextTemperature;
                     }
                 }
 
@@ -475,31 +475,31 @@ namespace A
                         TridiagonalMatrix.SolveThomas(count, south, diagonal, north, rhsY, resultY);
                         for (int y = column.StartI, k = 0; y <= column.EndI; y++, k++)
                         {
-                            this.GetCell(column.J, y).bj = resultY[k];
+                            this.GetCell(column.J, y).NextTemperature = resultY[k];
                         }
                     }
                 }
 
-                // Change is measured across one full row-plus-column iteration, comparing bk with
-                // the new bj.
+                // Change is measured across one full row-plus-column iteration, comparing PreviousTemperature with
+                // the new NextTemperature.
                 maxDelta = 0d;
                 foreach (HeatBlock row in this.rowSegments)
                 {
                     for (int x = row.StartI; x <= row.EndI; x++)
                     {
                         HeatCell cell = this.GetCell(x, row.J);
-                        maxDelta = Math.Max(maxDelta, Math.Abs(cell.bk - cell.bj));
+                        maxDelta = Math.Max(maxDelta, Math.Abs(cell.PreviousTemperature - cell.NextTemperature));
                     }
                 }
 
-                // Commits the iteration and refreshes bk as the next reference.
+                // Commits the iteration and refreshes PreviousTemperature as the next reference.
                 foreach (HeatBlock row in this.rowSegments)
                 {
                     for (int x = row.StartI; x <= row.EndI; x++)
                     {
                         HeatCell cell = this.GetCell(x, row.J);
-                        cell.bi = cell.bj;
-                        cell.bk = cell.bj;
+                        cell.Temperature = cell.NextTemperature;
+                        cell.PreviousTemperature = cell.NextTemperature;
                     }
                 }
             }
@@ -532,31 +532,31 @@ namespace A
                     double height = this.GetHeight(cell);
                     double diag = 0d;
                     // Interior material cell: the diagonal is minus the sum of both face
-                    // conductances, plus a transient term bl·w·h/Δt when Δt is not near zero. This
-                    // assumes both x neighbours exist. A null neighbour throws at .bm.
+                    // conductances, plus a transient term TransientCoefficient·w·h/Δt when Δt is not near zero. This
+                    // assumes both x neighbours exist. A null neighbour throws at .HalfResistanceX.
                     if (cell is HeatMaterialCell)
                     {
-                        double westResistance = cell.bm + west.bm;
-                        double eastResistance = cell.bm + east.bm;
+                        double westResistance = cell.HalfResistanceX + west.HalfResistanceX;
+                        double eastResistance = cell.HalfResistanceX + east.HalfResistanceX;
                         diag -= 1d / westResistance * height;
                         diag -= 1d / eastResistance * height;
                         if (timeStep > 1e-10)
                         {
-                            diag -= cell.bl * width * height / timeStep;
+                            diag -= cell.TransientCoefficient * width * height / timeStep;
                         }
                     }
                     else if (cell is HeatInterfaceCell)
                     {
                         FvmBoundary bc = this.GetCellBoundary(cell as HeatInterfaceCell);
-                        // Fixed-temperature boundary row: diagonal -1 with right-hand side -al, so
-                        // the equation reduces to T = al.
+                        // Fixed-temperature boundary row: diagonal -1 with right-hand side -bc.Temperature, so
+                        // the equation reduces to T = bc.Temperature.
                         if (bc.Kind == FvmBoundaryKind.FixedTemperature)
                         {
                             diag = -1d;
                         }
                         else
                         {
-                            // Convective boundary: surface conductance am·h, plus the conductance
+                            // Convective boundary: surface conductance bc.Conductance·h, plus the conductance
                             // toward the one adjacent material cell, east checked first.
                             if (bc.Conductance > 1e-08)
                             {
@@ -564,11 +564,11 @@ namespace A
                             }
                             if (east is HeatMaterialCell)
                             {
-                                diag -= 1d / east.bm * height;
+                                diag -= 1d / east.HalfResistanceX * height;
                             }
                             else if (west is HeatMaterialCell)
                             {
-                                diag -= 1d / west.bm * height;
+                                diag -= 1d / west.HalfResistanceX * height;
                             }
                         }
                     }
@@ -587,12 +587,12 @@ namespace A
                             }
                             else if (east is HeatMaterialCell)
                             {
-                                up = 1d / east.bm * height;
+                                up = 1d / east.HalfResistanceX * height;
                             }
                         }
                         else
                         {
-                            up = 1d / (cell.bm + east.bm) * height;
+                            up = 1d / (cell.HalfResistanceX + east.HalfResistanceX) * height;
                         }
                         solver.Matrix.Upper[k] += up;
                     }
@@ -608,17 +608,17 @@ namespace A
                             }
                             else if (west is HeatMaterialCell)
                             {
-                                low += 1d / west.bm * height;
+                                low += 1d / west.HalfResistanceX * height;
                             }
                         }
                         else
                         {
-                            low += 1d / (west.bm + cell.bm) * height;
+                            low += 1d / (west.HalfResistanceX + cell.HalfResistanceX) * height;
                         }
                         solver.Matrix.Lower[k] += low;
                     }
 
-                    // Boundary right-hand side is -al·am·h for convection, or -al when am is near
+                    // Boundary right-hand side is -bc.Temperature·bc.Conductance·h for convection, or -bc.Temperature when bc.Conductance is near
                     // zero, which covers the fixed-temperature case.
                     double rhs = 0d;
                     if (cell is HeatInterfaceCell)
@@ -635,7 +635,7 @@ namespace A
                     }
                     else if (timeStep > 1e-10)
                     {
-                        rhs += cell.bi * cell.bl * width * height / timeStep;
+                        rhs += cell.Temperature * cell.TransientCoefficient * width * height / timeStep;
                     }
                     solver.Rhs[k] = rhs;
                     x++;
@@ -693,21 +693,21 @@ namespace A
                 double boundaryFace = 0d;
                 if (cell is HeatMaterialCell)
                 {
-                    // The x direction uses bm with height as the face length, and y uses bn with
+                    // The x direction uses HalfResistanceX with height as the face length, and y uses HalfResistanceY with
                     // width.
                     if (direction == 'x')
                     {
-                        diag -= 1d / (cell.bm + prev.bm) * height;
-                        diag -= 1d / (cell.bm + next.bm) * height;
+                        diag -= 1d / (cell.HalfResistanceX + prev.HalfResistanceX) * height;
+                        diag -= 1d / (cell.HalfResistanceX + next.HalfResistanceX) * height;
                     }
                     else
                     {
-                        diag -= 1d / (cell.bn + below.bn) * width;
-                        diag -= 1d / (cell.bn + above.bn) * width;
+                        diag -= 1d / (cell.HalfResistanceY + below.HalfResistanceY) * width;
+                        diag -= 1d / (cell.HalfResistanceY + above.HalfResistanceY) * width;
                     }
                     if (timeStep > 1e-10)
                     {
-                        diag -= cell.bl * width * height / timeStep;
+                        diag -= cell.TransientCoefficient * width * height / timeStep;
                     }
                     // The couplings across the line (y neighbours of an x line, x neighbours of a
                     // y line) enter at their current temperatures, so each sweep balances the
@@ -716,9 +716,9 @@ namespace A
                     {
                         if (side != null)
                         {
-                            double across = direction == 'x' ? 1d / (cell.bn + side.bn) * width : 1d / (cell.bm + side.bm) * height;
+                            double across = direction == 'x' ? 1d / (cell.HalfResistanceY + side.HalfResistanceY) * width : 1d / (cell.HalfResistanceX + side.HalfResistanceX) * height;
                             diag -= across;
-                            acrossFlow -= across * side.bi;
+                            acrossFlow -= across * side.Temperature;
                         }
                     }
                     materialCells++;
@@ -744,15 +744,15 @@ namespace A
                         {
                             HeatCell material = lineNext is HeatMaterialCell ? lineNext : linePrev;
                             boundaryFace = direction == 'x' ? height : width;
-                            diag -= 1d / (direction == 'x' ? material.bm : material.bn) * boundaryFace;
+                            diag -= 1d / (direction == 'x' ? material.HalfResistanceX : material.HalfResistanceY) * boundaryFace;
                         }
                         else if (acrossNext is HeatMaterialCell || acrossPrev is HeatMaterialCell)
                         {
                             HeatCell material = acrossNext is HeatMaterialCell ? acrossNext : acrossPrev;
                             boundaryFace = direction == 'x' ? width : height;
-                            double across = 1d / (direction == 'x' ? material.bn : material.bm) * boundaryFace;
+                            double across = 1d / (direction == 'x' ? material.HalfResistanceY : material.HalfResistanceX) * boundaryFace;
                             diag -= across;
-                            acrossFlow -= across * material.bi;
+                            acrossFlow -= across * material.Temperature;
                         }
                         if (bc.Conductance > 1e-08)
                         {
@@ -761,7 +761,7 @@ namespace A
                         if (diag == 0d)
                         {
                             diag = -1d;
-                            acrossFlow = -cell.bi;
+                            acrossFlow = -cell.Temperature;
                         }
                     }
                 }
@@ -780,12 +780,12 @@ namespace A
                         }
                         else if (next is HeatMaterialCell)
                         {
-                            up = 1d / next.bm * height;
+                            up = 1d / next.HalfResistanceX * height;
                         }
                     }
                     else
                     {
-                        up = 1d / (cell.bm + next.bm) * height;
+                        up = 1d / (cell.HalfResistanceX + next.HalfResistanceX) * height;
                     }
                     upper[k] = up;
                 }
@@ -805,12 +805,12 @@ namespace A
                         }
                         else if (prev is HeatMaterialCell)
                         {
-                            low += 1d / prev.bm * height;
+                            low += 1d / prev.HalfResistanceX * height;
                         }
                     }
                     else
                     {
-                        low += 1d / (prev.bm + cell.bm) * height;
+                        low += 1d / (prev.HalfResistanceX + cell.HalfResistanceX) * height;
                     }
                     lower[k] = low;
                 }
@@ -832,12 +832,12 @@ namespace A
                         }
                         else if (above is HeatMaterialCell)
                         {
-                            toNorth = 1d / above.bn * width;
+                            toNorth = 1d / above.HalfResistanceY * width;
                         }
                     }
                     else if (above != null)
                     {
-                        toNorth = 1d / (cell.bn + above.bn) * width;
+                        toNorth = 1d / (cell.HalfResistanceY + above.HalfResistanceY) * width;
                     }
                     north[k] = toNorth;
                 }
@@ -857,12 +857,12 @@ namespace A
                         }
                         else if (below is HeatMaterialCell)
                         {
-                            toSouth += 1d / below.bn * width;
+                            toSouth += 1d / below.HalfResistanceY * width;
                         }
                     }
                     else if (below != null)
                     {
-                        toSouth += 1d / (below.bn + cell.bn) * width;
+                        toSouth += 1d / (below.HalfResistanceY + cell.HalfResistanceY) * width;
                     }
                     south[k] = toSouth;
                 }
@@ -886,9 +886,9 @@ namespace A
                 }
                 else if (timeStep > 1e-10)
                 {
-                    // The transient source is -bi·bl·w·h/Δt, matching the sign of the negative
+                    // The transient source is -Temperature·TransientCoefficient·w·h/Δt, matching the sign of the negative
                     // diagonal term.
-                    right += -cell.bi * cell.bl * width * height / timeStep;
+                    right += -cell.Temperature * cell.TransientCoefficient * width * height / timeStep;
                 }
                 rhs[k] = right + acrossFlow;
                 position++;
@@ -918,13 +918,13 @@ namespace A
                 double diag = 0d;
                 if (cell is HeatMaterialCell)
                 {
-                    double westResistance = cell.bm + west.bm;
-                    double eastResistance = cell.bm + east.bm;
+                    double westResistance = cell.HalfResistanceX + west.HalfResistanceX;
+                    double eastResistance = cell.HalfResistanceX + east.HalfResistanceX;
                     diag -= 1d / westResistance * height;
                     diag -= 1d / eastResistance * height;
                     if (timeStep > 1e-10)
                     {
-                        diag -= cell.bl * width * height / timeStep;
+                        diag -= cell.TransientCoefficient * width * height / timeStep;
                     }
                 }
                 else if (cell is HeatInterfaceCell)
@@ -942,11 +942,11 @@ namespace A
                         }
                         if (east is HeatMaterialCell)
                         {
-                            diag -= 1d / east.bm * height;
+                            diag -= 1d / east.HalfResistanceX * height;
                         }
                         else if (west is HeatMaterialCell)
                         {
-                            diag -= 1d / west.bm * height;
+                            diag -= 1d / west.HalfResistanceX * height;
                         }
                     }
                 }
@@ -963,12 +963,12 @@ namespace A
                         }
                         else if (east is HeatMaterialCell)
                         {
-                            up = 1d / east.bm * height;
+                            up = 1d / east.HalfResistanceX * height;
                         }
                     }
                     else
                     {
-                        up = 1d / (cell.bm + east.bm) * height;
+                        up = 1d / (cell.HalfResistanceX + east.HalfResistanceX) * height;
                     }
                     upper[k] += up;
                 }
@@ -984,12 +984,12 @@ namespace A
                         }
                         else if (west is HeatMaterialCell)
                         {
-                            low += 1d / west.bm * height;
+                            low += 1d / west.HalfResistanceX * height;
                         }
                     }
                     else
                     {
-                        low += 1d / (west.bm + cell.bm) * height;
+                        low += 1d / (west.HalfResistanceX + cell.HalfResistanceX) * height;
                     }
                     lower[k] += low;
                 }
@@ -1009,7 +1009,7 @@ namespace A
                 }
                 else if (timeStep > 1e-10)
                 {
-                    right += -cell.bi * cell.bl * width * height / timeStep;
+                    right += -cell.Temperature * cell.TransientCoefficient * width * height / timeStep;
                 }
                 rhs[k] = right;
                 x++;
@@ -1018,7 +1018,7 @@ namespace A
         }
 
         /// <summary>
-        /// Column counterpart of FillRowCoefficients. It uses bn, width as the face length and
+        /// Column counterpart of FillRowCoefficients. It uses HalfResistanceY, width as the face length and
         /// below/above neighbours. The same += precondition applies.
         /// </summary>
         private void FillColumnCoefficients(HeatBlock column, double timeStep, double[] lower, double[] diagonal, double[] upper, double[] rhs)
@@ -1037,13 +1037,13 @@ namespace A
                 double diag = 0d;
                 if (cell is HeatMaterialCell)
                 {
-                    double belowResistance = cell.bn + below.bn;
-                    double aboveResistance = cell.bn + above.bn;
+                    double belowResistance = cell.HalfResistanceY + below.HalfResistanceY;
+                    double aboveResistance = cell.HalfResistanceY + above.HalfResistanceY;
                     diag -= 1d / belowResistance * width;
                     diag -= 1d / aboveResistance * width;
                     if (timeStep > 1e-10)
                     {
-                        diag -= cell.bl * width * height / timeStep;
+                        diag -= cell.TransientCoefficient * width * height / timeStep;
                     }
                 }
                 else if (cell is HeatInterfaceCell)
@@ -1061,11 +1061,11 @@ namespace A
                         }
                         if (below is HeatMaterialCell)
                         {
-                            diag -= 1d / below.bn * width;
+                            diag -= 1d / below.HalfResistanceY * width;
                         }
                         else if (above is HeatMaterialCell)
                         {
-                            diag -= 1d / above.bn * width;
+                            diag -= 1d / above.HalfResistanceY * width;
                         }
                     }
                 }
@@ -1082,12 +1082,12 @@ namespace A
                         }
                         else if (above is HeatMaterialCell)
                         {
-                            up = 1d / above.bn * width;
+                            up = 1d / above.HalfResistanceY * width;
                         }
                     }
                     else
                     {
-                        up = 1d / (cell.bn + above.bn) * width;
+                        up = 1d / (cell.HalfResistanceY + above.HalfResistanceY) * width;
                     }
                     upper[k] += up;
                 }
@@ -1103,12 +1103,12 @@ namespace A
                         }
                         else if (below is HeatMaterialCell)
                         {
-                            low += 1d / below.bn * width;
+                            low += 1d / below.HalfResistanceY * width;
                         }
                     }
                     else
                     {
-                        low += 1d / (below.bn + cell.bn) * width;
+                        low += 1d / (below.HalfResistanceY + cell.HalfResistanceY) * width;
                     }
                     lower[k] += low;
                 }
@@ -1128,7 +1128,7 @@ namespace A
                 }
                 else if (timeStep > 1e-10)
                 {
-                    right += -cell.bi * cell.bl * width * height / timeStep;
+                    right += -cell.Temperature * cell.TransientCoefficient * width * height / timeStep;
                 }
                 rhs[k] = right;
                 y++;
@@ -1170,12 +1170,12 @@ namespace A
         }
 
         /// <summary>
-        /// bq carries the start temperature.
+        /// StartTemperature carries the start temperature.
         /// </summary>
         public void Step003_SetCell(int i, int j, int matID, double startTemperature)
         {
             HeatMaterialCell cell = new HeatMaterialCell(i, j, matID);
-            cell.bq = startTemperature;
+            cell.StartTemperature = startTemperature;
             this.grid.m_Cells[i - 1, j - 1] = cell;
         }
 
@@ -1668,7 +1668,7 @@ namespace A
                 {
                     // Starts min and max from the first cell so the range does not wrongly include
                     // 0.
-                    minT = maxT = (float)this.GetCell(this.rowSegments[0].StartI, this.rowSegments[0].J).bi;
+                    minT = maxT = (float)this.GetCell(this.rowSegments[0].StartI, this.rowSegments[0].J).Temperature;
                     foreach (HeatBlock node in this.rowSegments)
                     {
                         for (int i = node.StartI; i <= node.EndI; i++)
@@ -1677,8 +1677,8 @@ namespace A
                             HeatCell cell = this.GetCell(i, j);
                             if (cell != null)
                             {
-                                minT = Math.Min(minT, (float)cell.bi);
-                                maxT = Math.Max(maxT, (float)cell.bi);
+                                minT = Math.Min(minT, (float)cell.Temperature);
+                                maxT = Math.Max(maxT, (float)cell.Temperature);
                             }
                         }
                     }
@@ -1713,10 +1713,10 @@ namespace A
                             {
                                 bool b = cell.GetPlotCoords(this, ref p1, ref p4);
                                 PlotRectangleElement eleRect = new PlotRectangleElement(
-                                    new HeatNode(p1.X, p1.Y, (float)cell.bi),
-                                    new HeatNode(p4.X, p1.Y, (float)cell.bi),
-                                    new HeatNode(p4.X, p4.Y, (float)cell.bi),
-                                    new HeatNode(p1.X, p4.Y, (float)cell.bi));
+                                    new HeatNode(p1.X, p1.Y, (float)cell.Temperature),
+                                    new HeatNode(p4.X, p1.Y, (float)cell.Temperature),
+                                    new HeatNode(p4.X, p4.Y, (float)cell.Temperature),
+                                    new HeatNode(p1.X, p4.Y, (float)cell.Temperature));
                                 HeatMaterial matOpt = this.GetCellMaterial(cell as HeatMaterialCell);
                                 if (matOpt != null)
                                 {

@@ -28,17 +28,17 @@ namespace A
         /// <summary>
         /// 单元瞬变项系数
         /// </summary>
-        public double bl;
+        public double TransientCoefficient;
 
         /// <summary>
         /// Half-cell thermal resistance in X.
         /// </summary>
-        public double bm;
+        public double HalfResistanceX;
 
         /// <summary>
         /// Half-cell thermal resistance in Y.
         /// </summary>
-        public double bn;
+        public double HalfResistanceY;
 
         /// <summary>
         /// -1 means no boundary condition has been assigned.
@@ -46,10 +46,10 @@ namespace A
         protected int m_BcNumber = -1;
 
         /// <summary>
-        /// Temperature of the cell (bi), its next value while a sweep runs (bj) and its value of
-        /// the previous iteration (bk), against which convergence is measured.
+        /// Temperature of the cell (Temperature), its next value while a sweep runs (NextTemperature) and its value of
+        /// the previous iteration (PreviousTemperature), against which convergence is measured.
         /// </summary>
-        public double bi, bj, bk;
+        public double Temperature, NextTemperature, PreviousTemperature;
 
         protected int m_I = -1;
 
@@ -282,7 +282,7 @@ namespace A
         /// <summary>
         /// Start temperature given with the cell.
         /// </summary>
-        internal double bq;
+        internal double StartTemperature;
 
         private int m_MaterialIndex = -1;
 
@@ -318,13 +318,13 @@ namespace A
             Source = MassSource; //求取质量源项
             // The transient coefficient is cell area times density times specific heat. With the
             // default material on a 0.1 by 0.2 cell: 0.02 * 1400 * 830 = 23240.
-            bl = wid * len * mt.Ps * mt.Cs; //计算单元瞬变项系数
+            TransientCoefficient = wid * len * mt.Ps * mt.Cs; //计算单元瞬变项系数
 
             // Each value is half the cell width or height over the conductivity. With a width of
             // 0.1 and the default LambdaX of 0.2, 0.05 / 0.2 gives 0.25. A zero conductivity makes
             // it infinite.
-            bm = 0.5 * wid / mt.LambdaX;
-            bn = 0.5 * len / mt.LambdaY;
+            HalfResistanceX = 0.5 * wid / mt.LambdaX;
+            HalfResistanceY = 0.5 * len / mt.LambdaY;
         }
 
         /// <summary>
