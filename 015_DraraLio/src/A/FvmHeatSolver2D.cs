@@ -1181,7 +1181,7 @@ namespace A
 
         /// <summary>
         /// Returns the 1-based boundary id for Step005. Kinds other than FvmBoundaryKind.HeatFlux and FvmBoundaryKind.Adiabatic widen the
-        /// temperature range ax..ay, and az is its span.
+        /// temperature range m_MinTemperature..m_MaxTemperature, and m_TemperatureSpan is its span.
         /// </summary>
         public int Step004_AddBoundary(IFvmBoundary boun)
         {
@@ -1189,9 +1189,9 @@ namespace A
             b.Solver = this;
             if (b.Kind != FvmBoundaryKind.HeatFlux && b.Kind != FvmBoundaryKind.Adiabatic)
             {
-                this.ax = Math.Min(this.ax, b.Temperature);
-                this.ay = Math.Max(this.ay, b.Temperature);
-                this.az = this.ay - this.ax;
+                this.m_MinTemperature = Math.Min(this.m_MinTemperature, b.Temperature);
+                this.m_MaxTemperature = Math.Max(this.m_MaxTemperature, b.Temperature);
+                this.m_TemperatureSpan = this.m_MaxTemperature - this.m_MinTemperature;
             }
             this.PhysicalElements.Add(b);
             return this.PhysicalElements.Count;

@@ -34,9 +34,9 @@ namespace A
         protected Exception m_LastError = null;
 
         /// <summary>
-        /// Range of the boundary temperatures: lowest (ax), highest (ay) and their span (az).
+        /// Range of the boundary temperatures: lowest (m_MinTemperature), highest (m_MaxTemperature) and their span (m_TemperatureSpan).
         /// </summary>
-        protected double ax = double.MaxValue, ay = double.MinValue, az = 0;
+        protected double m_MinTemperature = double.MaxValue, m_MaxTemperature = double.MinValue, m_TemperatureSpan = 0;
 
         /// <summary>
         /// 构造函数
