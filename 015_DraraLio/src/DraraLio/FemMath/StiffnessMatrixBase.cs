@@ -39,7 +39,7 @@ namespace DraraLio.FemMath
         /// <summary>
         /// The arguments of the worker's job; marked Cancel when the solve is cancelled.
         /// </summary>
-        internal DoWorkEventArgs a_ { get; set; }
+        internal DoWorkEventArgs WorkerArgs { get; set; }
 
         public double this[int i, int j]
         {
@@ -120,9 +120,9 @@ namespace DraraLio.FemMath
             {
                 if (Worker.CancellationPending)
                 {
-                    if (a_ != null)
+                    if (WorkerArgs != null)
                     {
-                        a_.Cancel = true;
+                        WorkerArgs.Cancel = true;
                     }
                     throw new OperationCanceledException();
                 }

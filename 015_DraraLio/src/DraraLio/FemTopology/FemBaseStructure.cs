@@ -82,7 +82,7 @@ namespace DraraLio.FemTopology
         /// <summary>
         /// 当前使用的后台工作记录器的参数
         /// </summary>
-        internal DoWorkEventArgs e_
+        internal DoWorkEventArgs WorkerArgs
         {
             get { return m_e; }
         }
@@ -166,7 +166,7 @@ namespace DraraLio.FemTopology
                 if (m_worker != null)
                 {
                     m_stiffness.Worker = m_worker;
-                    m_stiffness.a_ = m_e;
+                    m_stiffness.WorkerArgs = m_e;
                 }
                 else if (OnCalculateEvent != null)
                 {
