@@ -2198,9 +2198,9 @@ namespace DraraLio
     /// <returns></returns>
     private int AddElement(HeatConduction2D source, int sourceElement, FemVector p1, FemVector p2, FemVector p3)
     {
-      int n1 = coordtab.FindNode((FemVector)p1);
-      int n2 = coordtab.FindNode((FemVector)p2);
-      int n3 = coordtab.FindNode((FemVector)p3);
+      int n1 = coordtab.FindNode(p1);
+      int n2 = coordtab.FindNode(p2);
+      int n3 = coordtab.FindNode(p3);
       int material = source.eleTab.GetMaterial(sourceElement);
       object value = source.eleTab.GetTag(sourceElement);
       bool toRefine = source.eleTab.GetToRefine(sourceElement);
