@@ -30,7 +30,7 @@ namespace A
     /// </summary>
     public virtual ISceneNode CreateNode()
     {
-      return (ISceneNode)(new SceneNode( this ));
+      return new SceneNode( this );
     }
   }
 }
