@@ -164,7 +164,7 @@ namespace Brivelin.MeltaBex.Files
 
         #endregion AsyncWorker Members
 
-		private bool DecodeGeometryHeaderChunk(FileChunk chunk, JO CO)
+		private bool DecodeGeometryHeaderChunk(FileChunk chunk, FileContents CO)
 		{
 			try
 			{
@@ -232,7 +232,7 @@ namespace Brivelin.MeltaBex.Files
 
 			try
 			{
-				JO CO = new JO();
+				FileContents CO = new FileContents();
                 // Four overall phases: reading chunks, resolving materials, linking geometry,
                 // linking lights.
                 Data.OverallMaximum = 4;
@@ -653,7 +653,7 @@ namespace Brivelin.MeltaBex.Files
 		/// Holds everything read from the file until the scene tree is assembled; the counts are
 		/// unsigned because the header stores them as 16-bit values.
 		/// </summary>
-		private class JO
+		private class FileContents
 		{
 			public byte VersionHigh = 0x00;
 			public byte VersionLow = 0x00;
