@@ -156,7 +156,7 @@ namespace Brivelin.MeltaBex.Files
       /// Getter helper: returns the entry for the current culture, or string.Empty when that
       /// language has none. No other language is tried as a fallback.
       /// </summary>
-      private string L(Dictionary<int, string> d)
+      private string GetForCurrentCulture(Dictionary<int, string> d)
       {
          string s;
          d.TryGetValue(Dictionary.CurrentCultureLCID, out s);
@@ -166,7 +166,7 @@ namespace Brivelin.MeltaBex.Files
       /// Setter helper: replaces the current culture's entry. Remove first so Add cannot throw on a
       /// duplicate key. A null value is stored and later reads back as string.Empty.
       /// </summary>
-      private void L(Dictionary<int, string> d, string s)
+      private void SetForCurrentCulture(Dictionary<int, string> d, string s)
       {
          d.Remove(Dictionary.CurrentCultureLCID);
          d.Add(Dictionary.CurrentCultureLCID, s);
@@ -182,34 +182,34 @@ namespace Brivelin.MeltaBex.Files
       }
 
       /// <summary>Specifies the product, where the .cyg file fits</summary>
-      public string Product { get { return L(productDict); } set { L(productDict, value); } }
+      public string Product { get { return GetForCurrentCulture(productDict); } set { SetForCurrentCulture(productDict, value); } }
 
       /// <summary>An URL pointing to the product's name</summary>
-      public string ProductLink { get { return L(productLinkDict); } set { L(productLinkDict, value); } }
+      public string ProductLink { get { return GetForCurrentCulture(productLinkDict); } set { SetForCurrentCulture(productLinkDict, value); } }
 
       /// <summary>A text describing the link provided in ProductLink</summary>
-      public string ProductLinkText { get { return L(productLinkTextDict); } set { L(productLinkTextDict, value); } }
+      public string ProductLinkText { get { return GetForCurrentCulture(productLinkTextDict); } set { SetForCurrentCulture(productLinkTextDict, value); } }
 
       /// <summary>Contains the company, the author of this file works for</summary>
-      public string Company { get { return L(companyDict); } set { L(companyDict, value); } }
+      public string Company { get { return GetForCurrentCulture(companyDict); } set { SetForCurrentCulture(companyDict, value); } }
 
       /// <summary>An URL pointing to the company of the author or creator for this .cyg file</summary>
-      public string CompanyLink { get { return L(companyLinkDict); } set { L(companyLinkDict, value); } }
+      public string CompanyLink { get { return GetForCurrentCulture(companyLinkDict); } set { SetForCurrentCulture(companyLinkDict, value); } }
 
       /// <summary>A text describing the link provided in CompanyLink</summary>
-      public string CompanyLinkText { get { return L(companyLinkTextDict); } set { L(companyLinkTextDict, value); } }
+      public string CompanyLinkText { get { return GetForCurrentCulture(companyLinkTextDict); } set { SetForCurrentCulture(companyLinkTextDict, value); } }
 
       /// <summary>Additional information about the product</summary>
-      public string AdditionalInfo { get { return L(additionalInfoDict); } set { L(additionalInfoDict, value); } }
+      public string AdditionalInfo { get { return GetForCurrentCulture(additionalInfoDict); } set { SetForCurrentCulture(additionalInfoDict, value); } }
 
       /// <summary>Optional comment about the file, often useful when the .cyg is part of purchasable files</summary>
-      public string Comment { get { return L(commentDict); } set { L(commentDict, value); } }
+      public string Comment { get { return GetForCurrentCulture(commentDict); } set { SetForCurrentCulture(commentDict, value); } }
 
       /// <summary>ToolTip title for the CyFace control, used to offer .cyg files</summary>
-      public string ToolTipTitle { get { return L(toolTipTitleDict); } set { L(toolTipTitleDict, value); } }
+      public string ToolTipTitle { get { return GetForCurrentCulture(toolTipTitleDict); } set { SetForCurrentCulture(toolTipTitleDict, value); } }
 
       /// <summary>ToolTip text for the CyFace control, used to offer .cyg files</summary>
-      public string ToolTipText { get { return L(toolTipTextDict); } set { L(toolTipTextDict, value); } }
+      public string ToolTipText { get { return GetForCurrentCulture(toolTipTextDict); } set { SetForCurrentCulture(toolTipTextDict, value); } }
 
       /// <summary>ToolTip image for the CyFace control, used to offer .cyg files</summary>
       public Image ToolTipImage { get { return toolTipImage; } set { if (toolTipImage != null && toolTipImage != value) toolTipImage.Dispose(); toolTipImage = value; } }
