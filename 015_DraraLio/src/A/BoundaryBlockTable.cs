@@ -165,7 +165,7 @@ namespace A
         /// <param name="blockValue">Boundary Index</param>
         /// <param name="node1">Start node of the boundary</param>
         /// <param name="node2">End node of the boundary</param>
-        public void T(int blockValue, int node1, int node2) 
+        public void SetBlockNodes(int blockValue, int node1, int node2) 
         {
             // Out-of-range block numbers are ignored, like in SetBlock.
             if (blockValue < 1 || blockValue > cntBlocks)
@@ -183,7 +183,7 @@ namespace A
         /// <param name="elementInTri">Element in triangle</param>
         /// <param name="par1">Temperature</param>
         /// <param name="par2">RadiatorSize</param>
-        public void H(int blockValue, int node, int elementInTri, double par1, double par2) 
+        public void SetBlockConditions(int blockValue, int node, int elementInTri, double par1, double par2) 
         {
             // Out-of-range block numbers are ignored without an error.
             if (blockValue < 1 || blockValue > cntBlocks)

@@ -139,13 +139,13 @@ namespace A
                             // The node read from the row goes in as the block index and the group
                             // number as the boundary node, so it only takes effect when the node
                             // number lies in 1..CntBlocks.
-                            boundaries.H(node, a+1, namb[a], par1, par2);
+                            boundaries.SetBlockConditions(node, a+1, namb[a], par1, par2);
                         } 
                         else {
                             int node1 = Convert.ToInt32( s[0] );
                             double par1 = Convert.ToDouble( s[1] );
                             double par2 = 0;
-                            boundaries.H(node1, a+1, namb[a], par1, par2);
+                            boundaries.SetBlockConditions(node1, a+1, namb[a], par1, par2);
                         }
                     }
                 }
@@ -332,7 +332,7 @@ namespace A
                     int node = Convert.ToInt32(input[1]);
                     int elementInTri = Convert.ToInt32(input[2]);
 
-                    num1.T(a, node, elementInTri);
+                    num1.SetBlockNodes(a, node, elementInTri);
 
                 }
                 else
@@ -347,10 +347,10 @@ namespace A
                     double par1 = Convert.ToDouble(input[4]);
 
                     double par2 = Convert.ToDouble(input[5]);
-                    num1.T(a, node, elementInTri);
+                    num1.SetBlockNodes(a, node, elementInTri);
                     // The file's block value is stored as the boundary node, and the element type
                     // as the element-in-triangle entry.
-                    num1.H(a, blockValue, elemType, par1, par2);
+                    num1.SetBlockConditions(a, blockValue, elemType, par1, par2);
                 }
     
             }

@@ -1052,7 +1052,7 @@ namespace DraraLio
           NodePair jk2 = FindMapping(k2, IJTab);
           if (jk1 != null && jk2 != null)
           {
-            boundaryTable.T(i, jk1.Node2, jk2.Node2);
+            boundaryTable.SetBlockNodes(i, jk1.Node2, jk2.Node2);
           }
         }
         return true;
@@ -2314,13 +2314,13 @@ namespace DraraLio
         int count = this.boundaryTable.CntBlocks + 1;
         this.boundaryTable.CntBlocks = count;
         int first = count;
-        this.boundaryTable.T(first, n1, n2);
-        this.boundaryTable.H(first, sec, type, value1, value2);
+        this.boundaryTable.SetBlockNodes(first, n1, n2);
+        this.boundaryTable.SetBlockConditions(first, sec, type, value1, value2);
         count = this.boundaryTable.CntBlocks + 1;
         this.boundaryTable.CntBlocks = count;
         int second = count;
-        this.boundaryTable.T((int)second, n3, n4);
-        this.boundaryTable.H(second, sec, type, value1, value2);
+        this.boundaryTable.SetBlockNodes((int)second, n3, n4);
+        this.boundaryTable.SetBlockConditions(second, sec, type, value1, value2);
       }
     }
     private void AddBoundary(int boundary, HeatConduction2D source, int n1, int n2)
@@ -2334,8 +2334,8 @@ namespace DraraLio
         int count = this.boundaryTable.CntBlocks + 1;
         this.boundaryTable.CntBlocks = count;
         int index = count;
-        this.boundaryTable.T(index, n1, n2);
-        this.boundaryTable.H(index, sec, type, value1, value2);
+        this.boundaryTable.SetBlockNodes(index, n1, n2);
+        this.boundaryTable.SetBlockConditions(index, sec, type, value1, value2);
       }
     }
 
@@ -2434,8 +2434,8 @@ namespace DraraLio
     /// </summary>
     public void ExternStep004_SetBoundary(int i, int sec, int n1, int n2, int type, double value1, double value2)
     {
-      this.boundaryTable.T(i, n1, n2);
-      this.boundaryTable.H(i, sec, type, value1, value2);
+      this.boundaryTable.SetBlockNodes(i, n1, n2);
+      this.boundaryTable.SetBlockConditions(i, sec, type, value1, value2);
     }
 
     /// <summary>
