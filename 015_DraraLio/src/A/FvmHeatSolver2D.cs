@@ -32,7 +32,7 @@ namespace A
         }
 
         /// <summary>
-        /// Returns null for any index outside 1..bt by 1..bu, so neighbour lookups at the grid edge
+        /// Returns null for any index outside 1..m_CellCountI by 1..m_CellCountJ, so neighbour lookups at the grid edge
         /// give null instead of throwing. Empty grid slots are also null.
         /// </summary>
         internal HeatCell GetCell(int i, int j)
