@@ -381,7 +381,7 @@ namespace A
         }
 
         /// <summary>
-        /// ADI iteration with the in-place tridiagonal routine TridiagonalMatrix.L. Each iteration solves every
+        /// ADI iteration with the in-place tridiagonal routine TridiagonalMatrix.SolveThomas. Each iteration solves every
         /// row, commits the result to Temperature, then solves every column. Segments shorter than three
         /// cells, or with no material cell, are skipped.
         /// </summary>
@@ -820,7 +820,7 @@ namespace A
                 }
 
                 // Vertical couplings are stored in north and south for the y sweep. For x lines
-                // they are filled but not passed to TridiagonalMatrix.L.
+                // they are filled but not passed to TridiagonalMatrix.SolveThomas.
                 if (k < count - 1)
                 {
                     double toNorth = 0d;
