@@ -13,9 +13,9 @@ namespace DraraLio.Fem2DHeat
     internal class ElementTable : ISerializable
     {
         /// <summary>
-        /// Triangle number i is stored in slot i-1; mb holds the material number.
+        /// Triangle number i is stored in slot i-1; materials holds the material number.
         /// </summary>
-        private int[] node1, node2, node3, mb;
+        private int[] node1, node2, node3, materials;
         private object[] tags;  // User reference.
         /// <summary>
         /// Whether we should perform adaptive refinement.
@@ -39,7 +39,7 @@ namespace DraraLio.Fem2DHeat
             // tags and toRefine are not stored; they are recreated below with default values.
             node2 = (int[])info.GetValue(GI.L(9385), typeof(int[]));
             node3 = (int[])info.GetValue(GI.L(9396), typeof(int[]));
-            mb = (int[])info.GetValue(GI.L(9407), typeof(int[]));
+            materials = (int[])info.GetValue(GI.L(9407), typeof(int[]));
             // The element count is rebuilt from the array length.
             this.cnt_elements = this.node1.Length;
             this.tags = new object[this.cnt_elements];
@@ -53,7 +53,7 @@ namespace DraraLio.Fem2DHeat
             node1 = null;
             node2 = null;
             node3 = null;
-            mb = null;
+            materials = null;
             tags = null;
         }
 
@@ -68,7 +68,7 @@ namespace DraraLio.Fem2DHeat
             node1 = new int[cnt_elements];
             node2 = new int[cnt_elements];
             node3 = new int[cnt_elements];
-            mb = new int[cnt_elements];
+            materials = new int[cnt_elements];
             tags = new object[cnt_elements];
             this.toRefine = new bool[this.cnt_elements];
             for (int a = 0; a < cnt_elements; a++)
@@ -76,7 +76,7 @@ namespace DraraLio.Fem2DHeat
                 node1[a] = source.node1[a];
                 node2[a] = source.node2[a];
                 node3[a] = source.node3[a];
-                mb[a] = source.mb[a];
+                materials[a] = source.materials[a];
                 // Tags are copied by reference, so both tables point to the same tag objects.
                 tags[a] = source.tags[a];
                 toRefine[a] = source.toRefine[a];
@@ -91,7 +91,7 @@ namespace DraraLio.Fem2DHeat
         public void GetObjectData(SerializationInfo info, StreamingContext context)
         {
             // Only the cnt_elements set slots are written, as the count is read back from the length.
-            int[] n1 = node1, n2 = node2, n3 = node3, m = mb;
+            int[] n1 = node1, n2 = node2, n3 = node3, m = materials;
             Array.Resize(ref n1, cnt_elements);
             Array.Resize(ref n2, cnt_elements);
             Array.Resize(ref n3, cnt_elements);
@@ -117,7 +117,7 @@ namespace DraraLio.Fem2DHeat
             this.node1 = new int[cnt_elements];
             this.node2 = new int[cnt_elements];
             this.node3 = new int[cnt_elements];
-            this.mb = new int[cnt_elements];
+            this.materials = new int[cnt_elements];
             this.tags = new object[cnt_elements];
             this.toRefine = new bool[this.cnt_elements];
             for (int a = 0; a < cnt_elements; a++)
@@ -125,7 +125,7 @@ namespace DraraLio.Fem2DHeat
                 node1[a] = -1;
                 node2[a] = -1;
                 node3[a] = -1;
-                mb[a] = -1;
+                materials[a] = -1;
                 this.tags[a] = null;
                 // New elements default to being refined.
                 this.toRefine[a] = true;
@@ -196,7 +196,7 @@ namespace DraraLio.Fem2DHeat
             this.node1[num - 1] = node1;
             this.node2[num - 1] = node2;
             this.node3[num - 1] = node3;
-            this.mb[num - 1] = material;
+            this.materials[num - 1] = material;
             this.toRefine[num - 1] = toRefine;
         }
 
@@ -211,7 +211,7 @@ namespace DraraLio.Fem2DHeat
             this.node1[num - 1] = node1;
             this.node2[num - 1] = node2;
             this.node3[num - 1] = node3;
-            this.mb[num - 1] = material;
+            this.materials[num - 1] = material;
             this.tags[num - 1] = tag;
             this.toRefine[num - 1] = toRefine;
 
@@ -335,7 +335,7 @@ namespace DraraLio.Fem2DHeat
             if (triangleNumber < 1 || triangleNumber > cnt_elements)
                 return 0;
 
-            return this.mb[triangleNumber - 1];
+            return this.materials[triangleNumber - 1];
         }
         #region PublicProperties
 
@@ -357,7 +357,7 @@ namespace DraraLio.Fem2DHeat
         {
             // Reports the allocated length, which can differ from CntElements after the setter
             // changes it.
-            get { return mb.Length; }
+            get { return materials.Length; }
         }
         #endregion
 
