@@ -266,10 +266,10 @@ namespace Brivelin.CyMath.HiddenLine
 					for (i = 0; i < faceCount; i++)
 					{
 						Face face = faceList[i];
-						for (j = 0; j < face.cl.Length; j++)
+						for (j = 0; j < face.Vertices.Length; j++)
 						{
-							face.cl[j].X = indexMap[face.cl[j].X];
-							used[face.cl[j].X] = 1;
+							face.Vertices[j].X = indexMap[face.Vertices[j].X];
+							used[face.Vertices[j].X] = 1;
 						}
 					}
 					break;
@@ -277,10 +277,10 @@ namespace Brivelin.CyMath.HiddenLine
 					for (i = 0; i < faceCount; i++)
 					{
 						Face face = faceList[i];
-						for (j = 0; j < face.cl.Length; j++)
+						for (j = 0; j < face.Vertices.Length; j++)
 						{
-							face.cl[j].Y = indexMap[face.cl[j].Y];
-							used[face.cl[j].Y] = 1;
+							face.Vertices[j].Y = indexMap[face.Vertices[j].Y];
+							used[face.Vertices[j].Y] = 1;
 						}
 					}
 					break;
@@ -288,10 +288,10 @@ namespace Brivelin.CyMath.HiddenLine
 					for (i = 0; i < faceCount; i++)
 					{
 						Face face = faceList[i];
-						for (j = 0; j < face.cl.Length; j++)
+						for (j = 0; j < face.Vertices.Length; j++)
 						{
-							face.cl[j].Z = indexMap[face.cl[j].Z];
-							used[face.cl[j].Z] = 1;
+							face.Vertices[j].Z = indexMap[face.Vertices[j].Z];
+							used[face.Vertices[j].Z] = 1;
 						}
 					}
 					break;
@@ -311,9 +311,9 @@ namespace Brivelin.CyMath.HiddenLine
 					for (i = 0; i < faceCount; i++)
 					{
 						Face face = faceList[i];
-						for (j = 0; j < face.cl.Length; j++)
+						for (j = 0; j < face.Vertices.Length; j++)
 						{
-							face.cl[j].X = used[face.cl[j].X];
+							face.Vertices[j].X = used[face.Vertices[j].X];
 						}
 					}
 					break;
@@ -321,9 +321,9 @@ namespace Brivelin.CyMath.HiddenLine
 					for (i = 0; i < faceCount; i++)
 					{
 						Face face = faceList[i];
-						for (j = 0; j < face.cl.Length; j++)
+						for (j = 0; j < face.Vertices.Length; j++)
 						{
-							face.cl[j].Y = used[face.cl[j].Y];
+							face.Vertices[j].Y = used[face.Vertices[j].Y];
 						}
 					}
 					break;
@@ -331,9 +331,9 @@ namespace Brivelin.CyMath.HiddenLine
 					for (i = 0; i < faceCount; i++)
 					{
 						Face face = faceList[i];
-						for (j = 0; j < face.cl.Length; j++)
+						for (j = 0; j < face.Vertices.Length; j++)
 						{
-							face.cl[j].Z = used[face.cl[j].Z];
+							face.Vertices[j].Z = used[face.Vertices[j].Z];
 						}
 					}
 					break;
@@ -367,13 +367,13 @@ namespace Brivelin.CyMath.HiddenLine
 				for (faceIndex = 0; faceIndex < faceList.Count; faceIndex++)
 				{
 					Face face = faceList[faceIndex];
-					for (i = 0; i < face.cl.Length; i++)
+					for (i = 0; i < face.Vertices.Length; i++)
 					{
-						corners[i] = new VertexIndex(face.cl[i]);
+						corners[i] = new VertexIndex(face.Vertices[i]);
 					}
 					start = 0;
 					VertexIndex.Copy(lowest, corners[0]);
-					for (i = 1; i < face.cl.Length; i++)
+					for (i = 1; i < face.Vertices.Length; i++)
 					{
 						if (corners[i].X < lowest.X)
 						{
@@ -391,10 +391,10 @@ namespace Brivelin.CyMath.HiddenLine
 						continue;
 					}
 					flags = face.Index & 0x10;
-					for (i = 0; i < face.cl.Length; i++)
+					for (i = 0; i < face.Vertices.Length; i++)
 					{
-						int source = (i + start) % face.cl.Length;
-						VertexIndex.Copy(face.cl[i], corners[source]);
+						int source = (i + start) % face.Vertices.Length;
+						VertexIndex.Copy(face.Vertices[i], corners[source]);
 						if ((edgeMasks[source] & face.Index) != 0)
 						{
 							flags += 1 << i;
@@ -426,13 +426,13 @@ namespace Brivelin.CyMath.HiddenLine
 				for (faceIndex = first; faceIndex < end; faceIndex++)
 				{
 					Face face = faceList[faceIndex];
-					for (i = 0; i < face.cl.Length; i++)
+					for (i = 0; i < face.Vertices.Length; i++)
 					{
-						corners[i] = new VertexIndex(face.cl[i]);
+						corners[i] = new VertexIndex(face.Vertices[i]);
 					}
 					start = 0;
 					VertexIndex.Copy(lowest, corners[0]);
-					for (i = 1; i < face.cl.Length; i++)
+					for (i = 1; i < face.Vertices.Length; i++)
 					{
 						if (corners[i].Z < lowest.Z)
 						{
@@ -445,10 +445,10 @@ namespace Brivelin.CyMath.HiddenLine
 						continue;
 					}
 					flags = face.Index & 0x10;
-					for (i = 0; i < face.cl.Length; i++)
+					for (i = 0; i < face.Vertices.Length; i++)
 					{
-						int source = (i + start) % face.cl.Length;
-						VertexIndex.Copy(face.cl[i], corners[source]);
+						int source = (i + start) % face.Vertices.Length;
+						VertexIndex.Copy(face.Vertices[i], corners[source]);
 						if ((edgeMasks[source] & face.Index) != 0)
 						{
 							flags += 1 << i;
@@ -483,7 +483,7 @@ namespace Brivelin.CyMath.HiddenLine
 				{
 					for (i = gap; i < faceList.Count; i++)
 					{
-						for (j = i - gap; j >= 0 && faceList[j].cl[0].X > faceList[j + gap].cl[0].X; j -= gap)
+						for (j = i - gap; j >= 0 && faceList[j].Vertices[0].X > faceList[j + gap].Vertices[0].X; j -= gap)
 						{
 							swap = new Face(faceList[j]);
 							Face.Copy(faceList[j], faceList[j + gap]);
@@ -492,13 +492,13 @@ namespace Brivelin.CyMath.HiddenLine
 					}
 				}
 				groupStarts.Add(0);
-				currentX = faceList[0].cl[0].X;
+				currentX = faceList[0].Vertices[0].X;
 				for (i = 0; i < faceList.Count; i++)
 				{
 					Face face = faceList[i];
-					if (face.cl[0].X > currentX)
+					if (face.Vertices[0].X > currentX)
 					{
-						currentX = face.cl[0].X;
+						currentX = face.Vertices[0].X;
 						groupStarts.Add(i);
 					}
 				}
@@ -527,7 +527,7 @@ namespace Brivelin.CyMath.HiddenLine
 				{
 					for (i = gap; i < count; i++)
 					{
-						for (int j = i - gap + first; j >= first && faceList[j].cl[0].Z > faceList[j + gap].cl[0].Z; j -= gap)
+						for (int j = i - gap + first; j >= first && faceList[j].Vertices[0].Z > faceList[j + gap].Vertices[0].Z; j -= gap)
 						{
 							Face swap = new Face(faceList[j]);
 							Face.Copy(faceList[j], faceList[j + gap]);
@@ -883,7 +883,7 @@ namespace Brivelin.CyMath.HiddenLine
 			}
 			Vector3 start = new Vector3(current.Start);
 			Face polygon = faceList[face.FaceIndex];
-			int edgeCount = polygon.cl.Length;
+			int edgeCount = polygon.Vertices.Length;
 			int hits = 0;
 			Vector3 intersection = null;
 			Vector3 enter = new Vector3();
@@ -897,7 +897,7 @@ namespace Brivelin.CyMath.HiddenLine
 					break;
 				}
 				int next = i + 1;
-				if (next >= polygon.cl.Length)
+				if (next >= polygon.Vertices.Length)
 				{
 					next = 0;
 				}
@@ -1064,15 +1064,15 @@ namespace Brivelin.CyMath.HiddenLine
 			while (face != null)
 			{
 				Face polygon = faceList[face.FaceIndex];
-				for (int i = 0; i < polygon.cl.Length; i++)
+				for (int i = 0; i < polygon.Vertices.Length; i++)
 				{
 					if ((edgeMasks[i] & polygon.Index) == 0)
 					{
 						continue;
 					}
-					int next = (i + 1) % polygon.cl.Length;
-					VertexIndex edgeStart = polygon.cl[i];
-					VertexIndex edgeEnd = polygon.cl[next];
+					int next = (i + 1) % polygon.Vertices.Length;
+					VertexIndex edgeStart = polygon.Vertices[i];
+					VertexIndex edgeEnd = polygon.Vertices[next];
 					if (edgeStart.X != edgeEnd.X || edgeStart.Y != edgeEnd.Y)
 					{
 						if (!AddSegment(edgeStart, edgeEnd, face.FaceIndex, face.EdgeIndices[i]))
@@ -1431,9 +1431,9 @@ namespace Brivelin.CyMath.HiddenLine
 				_ = yCoordinates.Add(p3.y * scale);
 				_ = zCoordinates.Add(p3.z * scale);
 				vertexCount = xCoordinates.Count;
-				face.cl[0] = new VertexIndex(count);
-				face.cl[1] = new VertexIndex(count + 1);
-				face.cl[2] = new VertexIndex(count + 2);
+				face.Vertices[0] = new VertexIndex(count);
+				face.Vertices[1] = new VertexIndex(count + 1);
+				face.Vertices[2] = new VertexIndex(count + 2);
 				faceList.AddItem(face);
 				return true;
 			}

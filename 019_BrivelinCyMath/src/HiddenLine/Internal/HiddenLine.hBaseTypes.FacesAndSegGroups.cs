@@ -216,7 +216,7 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 
 		public Brivelin.CyMath.HiddenLine.Tools.hPlane Plane;
 
-		public VertexIndex[] cl;
+		public VertexIndex[] Vertices;
 
 		public Brivelin.CyMath.HiddenLine.HiddenLine Owner;
 
@@ -231,7 +231,7 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 				}
 			}
 			this.Owner = owner;
-			this.cl = new VertexIndex[vertexCount];
+			this.Vertices = new VertexIndex[vertexCount];
 		}
 
 		public Face(Face source)
@@ -249,11 +249,11 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 			{
 				target.Plane = new Brivelin.CyMath.HiddenLine.Tools.hPlane(source.Plane);
 			}
-			target.cl = new VertexIndex[source.cl.Length];
-			for (int _i = 0; _i < source.cl.Length; _i++)
+			target.Vertices = new VertexIndex[source.Vertices.Length];
+			for (int _i = 0; _i < source.Vertices.Length; _i++)
 			{
 				// Each vertex index is deep-copied, while Owner is shared.
-				target.cl[_i] = new VertexIndex(source.cl[_i]);
+				target.Vertices[_i] = new VertexIndex(source.Vertices[_i]);
 			}
 			target.Owner = source.Owner;
 		}
@@ -262,22 +262,22 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 		{
 			// Each coordinate is looked up in its own owner array through the matching X, Y or Z
 			// index.
-			return new Brivelin.CyMath.Vector3(this.Owner.xCoordinates[this.cl[index].X], this.Owner.yCoordinates[this.cl[index].Y], this.Owner.zCoordinates[this.cl[index].Z]);
+			return new Brivelin.CyMath.Vector3(this.Owner.xCoordinates[this.Vertices[index].X], this.Owner.yCoordinates[this.Vertices[index].Y], this.Owner.zCoordinates[this.Vertices[index].Z]);
 		}
 
 		public double GetX(int index)
 		{
-			return this.Owner.xCoordinates[this.cl[index].X];
+			return this.Owner.xCoordinates[this.Vertices[index].X];
 		}
 
 		public double GetY(int index)
 		{
-			return this.Owner.yCoordinates[this.cl[index].Y];
+			return this.Owner.yCoordinates[this.Vertices[index].Y];
 		}
 
 		public double GetZ(int index)
 		{
-			return this.Owner.zCoordinates[this.cl[index].Z];
+			return this.Owner.zCoordinates[this.Vertices[index].Z];
 		}
 
 		public void ComputePlane()
@@ -287,15 +287,15 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 				Brivelin.CyMath.Vector3 _v1, _v2;
 				// A triangle uses edges from vertex 1. A quad uses its two diagonals, which gives
 				// an averaged normal when the quad is not flat.
-				if (this.cl.Length == 3)
+				if (this.Vertices.Length == 3)
 				{
-					_v1 = new Brivelin.CyMath.Vector3(this.Owner.xCoordinates[this.cl[2].X] - this.Owner.xCoordinates[this.cl[1].X], this.Owner.yCoordinates[this.cl[2].Y] - this.Owner.yCoordinates[this.cl[1].Y], this.Owner.zCoordinates[this.cl[2].Z] - this.Owner.zCoordinates[this.cl[1].Z]);
-					_v2 = new Brivelin.CyMath.Vector3(this.Owner.xCoordinates[this.cl[0].X] - this.Owner.xCoordinates[this.cl[1].X], this.Owner.yCoordinates[this.cl[0].Y] - this.Owner.yCoordinates[this.cl[1].Y], this.Owner.zCoordinates[this.cl[0].Z] - this.Owner.zCoordinates[this.cl[1].Z]);
+					_v1 = new Brivelin.CyMath.Vector3(this.Owner.xCoordinates[this.Vertices[2].X] - this.Owner.xCoordinates[this.Vertices[1].X], this.Owner.yCoordinates[this.Vertices[2].Y] - this.Owner.yCoordinates[this.Vertices[1].Y], this.Owner.zCoordinates[this.Vertices[2].Z] - this.Owner.zCoordinates[this.Vertices[1].Z]);
+					_v2 = new Brivelin.CyMath.Vector3(this.Owner.xCoordinates[this.Vertices[0].X] - this.Owner.xCoordinates[this.Vertices[1].X], this.Owner.yCoordinates[this.Vertices[0].Y] - this.Owner.yCoordinates[this.Vertices[1].Y], this.Owner.zCoordinates[this.Vertices[0].Z] - this.Owner.zCoordinates[this.Vertices[1].Z]);
 				}
 				else
 				{
-					_v1 = new Brivelin.CyMath.Vector3(this.Owner.xCoordinates[this.cl[2].X] - this.Owner.xCoordinates[this.cl[0].X], this.Owner.yCoordinates[this.cl[2].Y] - this.Owner.yCoordinates[this.cl[0].Y], this.Owner.zCoordinates[this.cl[2].Z] - this.Owner.zCoordinates[this.cl[0].Z]);
-					_v2 = new Brivelin.CyMath.Vector3(this.Owner.xCoordinates[this.cl[3].X] - this.Owner.xCoordinates[this.cl[1].X], this.Owner.yCoordinates[this.cl[3].Y] - this.Owner.yCoordinates[this.cl[1].Y], this.Owner.zCoordinates[this.cl[3].Z] - this.Owner.zCoordinates[this.cl[1].Z]);
+					_v1 = new Brivelin.CyMath.Vector3(this.Owner.xCoordinates[this.Vertices[2].X] - this.Owner.xCoordinates[this.Vertices[0].X], this.Owner.yCoordinates[this.Vertices[2].Y] - this.Owner.yCoordinates[this.Vertices[0].Y], this.Owner.zCoordinates[this.Vertices[2].Z] - this.Owner.zCoordinates[this.Vertices[0].Z]);
+					_v2 = new Brivelin.CyMath.Vector3(this.Owner.xCoordinates[this.Vertices[3].X] - this.Owner.xCoordinates[this.Vertices[1].X], this.Owner.yCoordinates[this.Vertices[3].Y] - this.Owner.yCoordinates[this.Vertices[1].Y], this.Owner.zCoordinates[this.Vertices[3].Z] - this.Owner.zCoordinates[this.Vertices[1].Z]);
 				}
 				Brivelin.CyMath.Vector3 _r1 = Brivelin.CyMath.Vector3.CrossProduct(_v1, _v2);
 				double _mod = _r1.Length;
@@ -348,7 +348,7 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 			this.Min.x = this.Max.x = _fPtr.GetX(0);
 			this.Min.y = this.Max.y = _fPtr.GetY(0);
 			this.Min.z = this.Max.z = _fPtr.GetZ(0);
-			for (int _i = 1; _i < _fPtr.cl.Length; _i++)
+			for (int _i = 1; _i < _fPtr.Vertices.Length; _i++)
 			{
 				this.Min.x = System.Math.Min(this.Min.x, _fPtr.GetX(_i));
 				this.Min.y = System.Math.Min(this.Min.y, _fPtr.GetY(_i));
@@ -362,12 +362,12 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 		private void AddEdges()
 		{
 			Face _ePtr = this.Owner.faceList[this.FaceIndex];
-			this.EdgeIndices = new int[_ePtr.cl.Length];
-			for (int _j = 0; _j < _ePtr.cl.Length; _j++)
+			this.EdgeIndices = new int[_ePtr.Vertices.Length];
+			for (int _j = 0; _j < _ePtr.Vertices.Length; _j++)
 			{
 				// The last edge closes the loop back to vertex 0.
 				int _o1 = _j + 1;
-				if (_o1 >= _ePtr.cl.Length)
+				if (_o1 >= _ePtr.Vertices.Length)
 				{
 					_o1 = 0;
 				}
