@@ -605,7 +605,7 @@ namespace Brivelin.CyMath.HiddenLine
 				FaceBounds next = null;
 				for (int i = first + 1; i < end; i++)
 				{
-					next = (last.ct = new FaceBounds(this, i));
+					next = (last.Next = new FaceBounds(this, i));
 					last = next;
 				}
 				return true;
@@ -621,14 +621,14 @@ namespace Brivelin.CyMath.HiddenLine
 		{
 			if (current.Equals(head))
 			{
-				head = current.ct;
+				head = current.Next;
 				current = null;
 				current = head;
 				return;
 			}
-			previous.ct = current.ct;
+			previous.Next = current.Next;
 			current = null;
-			current = previous.ct;
+			current = previous.Next;
 		}
 
 		/// <summary>
@@ -1036,7 +1036,7 @@ namespace Brivelin.CyMath.HiddenLine
 				{
 					break;
 				}
-				face = face.ct;
+				face = face.Next;
 			}
 			if (segments == newSegments)
 			{
@@ -1085,7 +1085,7 @@ namespace Brivelin.CyMath.HiddenLine
 				if (polygon.Plane != null && (polygon.Index & 0x10) != 0 && Math.Abs(polygon.Plane.n.z) > tolerance)
 				{
 					previous = face;
-					face = previous.ct;
+					face = previous.Next;
 					continue;
 				}
 				RemoveFace(ref newFaces, ref face, ref previous);
@@ -1142,11 +1142,11 @@ namespace Brivelin.CyMath.HiddenLine
 					continue;
 				}
 				previousFace = face;
-				face = previousFace.ct;
+				face = previousFace.Next;
 			}
 			if (previousFace != null)
 			{
-				previousFace.ct = newFaces;
+				previousFace.Next = newFaces;
 			}
 			else
 			{

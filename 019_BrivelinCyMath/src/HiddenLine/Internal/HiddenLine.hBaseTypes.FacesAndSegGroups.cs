@@ -331,7 +331,7 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 
 		public int[] EdgeIndices;
 
-		public FaceBounds ct;
+		public FaceBounds Next;
 
 		public FaceBounds(Brivelin.CyMath.HiddenLine.HiddenLine owner, int faceIndex)
 		{
