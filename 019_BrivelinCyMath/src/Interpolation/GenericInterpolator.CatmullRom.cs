@@ -28,7 +28,7 @@ namespace Brivelin.CyMath.Interpolation
 					next = Math.Min(next, n - 1);
 					scale = 1.0;
 				}
-				tangents[i] = ar.Scale(ar.Subtract(values.Array[values.Offset + next], values.Array[values.Offset + prev]), scale);
+				tangents[i] = calculator.Scale(calculator.Subtract(values.Array[values.Offset + next], values.Array[values.Offset + prev]), scale);
 			}
 			return tangents;
 		}

@@ -9,14 +9,14 @@ namespace Brivelin.CyMath.Interpolation
 		/// Shared calculator instance for all arithmetic on T. One is created per closed generic
 		/// type in the static constructor, so C must be stateless for this sharing to hold.
 		/// </summary>
-		private readonly static C ar;
+		private readonly static C calculator;
 
 		/// <summary>
 		/// Cosine easing lookup table with 251 entries, indexed by (int)(250 * percent). Entry k
 		/// equals 0.5 - cos(pi * k / 250) / 2, so entry 0 is 0, entry 125 is 0.5 and entry 250 is
 		/// 1.
 		/// </summary>
-		private readonly static double[] L;
+		private readonly static double[] cosineTable;
 
 		/// <summary>
 		/// Whether Catmull-Rom interpolation treats the values as a closed loop.
@@ -43,14 +43,14 @@ namespace Brivelin.CyMath.Interpolation
 		{
 			// The table must keep exactly 251 entries. A percent of 1.0 maps to index 250, and any
 			// percent above 1.0 or below 0 indexes outside the array and throws.
-			L = new double[] { 0, 3.94778980919e-05, 0.00015790535835003, 0.000355263679705398, 0.000631521696991266, 0.000986635785864221, 0.00142054986969303, 0.00193319542841375, 0.00252449150934991, 0.0031943447399958, 0.00394264934276106, 0.00476928715167435, 0.00567412763104297, 0.00665702789606598, 0.00771783273539733, 0.00885637463565569, 0.0100724738078766, 0.0113659382159033, 0.0127365636067114, 0.0141841335426631, 0.0157084194356845, 0.0173091805833631, 0.018986164206957, 0.0207391054913121, 0.0225677276266785, 0.0244717418524232, 0.0264508475026278, 0.0285047320535678, 0.030633071173063, 0.032835528771694, 0.0351117570558743, 0.037461396582771, 0.0398840763170649, 0.0423794136895413, 0.0449470146575022, 0.0475864737669903, 0.0502973742168145, 0.0530792879243682, 0.0559317755932278, 0.0588543867825234, 0.0618466599780683, 0.0649081226652372, 0.0680382914035824, 0.0712366719031739, 0.0745027591026541, 0.0778360372489925,
+			cosineTable = new double[] { 0, 3.94778980919e-05, 0.00015790535835003, 0.000355263679705398, 0.000631521696991266, 0.000986635785864221, 0.00142054986969303, 0.00193319542841375, 0.00252449150934991, 0.0031943447399958, 0.00394264934276106, 0.00476928715167435, 0.00567412763104297, 0.00665702789606598, 0.00771783273539733, 0.00885637463565569, 0.0100724738078766, 0.0113659382159033, 0.0127365636067114, 0.0141841335426631, 0.0157084194356845, 0.0173091805833631, 0.018986164206957, 0.0207391054913121, 0.0225677276266785, 0.0244717418524232, 0.0264508475026278, 0.0285047320535678, 0.030633071173063, 0.032835528771694, 0.0351117570558743, 0.037461396582771, 0.0398840763170649, 0.0423794136895413, 0.0449470146575022, 0.0475864737669903, 0.0502973742168145, 0.0530792879243682, 0.0559317755932278, 0.0588543867825234, 0.0618466599780683, 0.0649081226652372, 0.0680382914035824, 0.0712366719031739, 0.0745027591026541, 0.0778360372489925,
 				0.0812359799789292, 0.0847020504020938, 0.0882337011857864, 0.0918303746414081, 0.0954915028125264, 0.0992165075645619, 0.103004800676082, 0.106855783931691, 0.110768849216488, 0.114743378612105, 0.118778744494276, 0.122874309631948, 0.127029427287909, 0.131243441320913, 0.135515686289294, 0.139845487556047, 0.144232161395357, 0.148675015100576, 0.153173347093598, 0.157726447035656, 0.162333595939488, 0.166994066282874, 0.171707122123522, 0.176472019215278, 0.181288005125655, 0.18615431935465, 0.191070193454833, 0.196034851152698, 0.201047508471241, 0.206107373853764, 0.211213648288867, 0.216365525436622, 0.221562191755906, 0.226802826632866, 0.232086602510502, 0.237412685019352, 0.242780233109247, 0.24818839918212, 0.253636329225855, 0.259123162949143, 0.264648033917334, 0.270210069689257, 0.275808391954984,
 				0.281442116674534, 0.287110354217464, 0.292812209503358, 0.298546782143169, 0.304313166581399, 0.3101104522391, 0.315937723657661, 0.321794060643375, 0.327678538412742, 0.333590227738507, 0.339528195096396, 0.345491502812527, 0.351479209211483, 0.357490368765012, 0.363524032241338, 0.369579246855052, 0.375655056417573, 0.381750501488138, 0.38786461952531, 0.393996445038973, 0.400145009742797, 0.406309342707138, 0.412488470512362, 0.418681417402559, 0.424887205439622, 0.431104854657682, 0.437333383217848, 0.443571807563259, 0.449819142574393, 0.456074401724629, 0.462336597236034, 0.468604740235344, 0.474877840910116, 0.481154908665033, 0.487434952278332, 0.493716980058324, 0.5, 0.506283019941677, 0.512565047721669, 0.518845091334968, 0.525122159089885, 0.531395259764657,
 				0.537663402763967, 0.543925598275372, 0.550180857425608, 0.556428192436741, 0.562666616782153, 0.56889514534232, 0.575112794560379, 0.581318582597442, 0.587511529487639, 0.593690657292863, 0.599854990257204, 0.606003554961028, 0.612135380474691, 0.618249498511863, 0.624344943582428, 0.630420753144949, 0.636475967758663, 0.642509631234989, 0.648520790788518, 0.654508497187475, 0.660471804903605, 0.666409772261494, 0.672321461587259, 0.678205939356626, 0.68406227634234, 0.689889547760901, 0.695686833418602, 0.701453217856832, 0.707187790496643, 0.712889645782537, 0.718557883325467, 0.724191608045017, 0.729789930310744, 0.735351966082667, 0.740876837050858, 0.746363670774146, 0.751811600817881, 0.757219766890754, 0.762587314980648, 0.767913397489499, 0.773197173367135, 0.778437808244095,
 				0.783634474563379, 0.788786351711134, 0.793892626146237, 0.79895249152876, 0.803965148847303, 0.808929806545168, 0.813845680645351, 0.818711994874345, 0.823527980784723, 0.828292877876479, 0.833005933717126, 0.837666404060513, 0.842273552964345, 0.846826652906403, 0.851324984899425, 0.855767838604643, 0.860154512443954, 0.864484313710706, 0.868756558679088, 0.872970572712092, 0.877125690368052, 0.881221255505725, 0.885256621387895, 0.889231150783512, 0.89314421606831, 0.896995199323918, 0.900783492435439, 0.904508497187474, 0.908169625358592, 0.911766298814214, 0.915297949597907, 0.918764020021071, 0.922163962751008, 0.925497240897347, 0.928763328096826, 0.931961708596418, 0.935091877334763, 0.938153340021932, 0.941145613217477, 0.944068224406773, 0.946920712075632, 0.949702625783186,
 				0.95241352623301, 0.955052985342498, 0.957620586310459, 0.960115923682936, 0.962538603417229, 0.964888242944126, 0.967164471228306, 0.969366928826937, 0.971495267946432, 0.973549152497373, 0.975528258147577, 0.977432272373322, 0.979260894508688, 0.981013835793043, 0.982690819416637, 0.984291580564316, 0.985815866457337, 0.987263436393289, 0.988634061784097, 0.989927526192124, 0.991143625364345, 0.992282167264603, 0.993342972103934, 0.994325872368957, 0.995230712848326, 0.996057350657239, 0.996805655260004, 0.99747550849065, 0.998066804571586, 0.998579450130307, 0.999013364214136, 0.999368478303009, 0.999644736320295, 0.99984209464165, 0.999960522101908, 1 };
 
-			ar = new C();
+			calculator = new C();
 		}
 
 		/// <summary>
@@ -200,7 +200,7 @@ namespace Brivelin.CyMath.Interpolation
 
 			for (int i = values.Offset + 1; i < values.Offset + values.Count; ++i)
 			{
-				arcLength += ar.IntervalSize(values.Array[i - 1], values.Array[i]);
+				arcLength += calculator.IntervalSize(values.Array[i - 1], values.Array[i]);
 			}
 			return arcLength;
 		}
@@ -222,7 +222,7 @@ namespace Brivelin.CyMath.Interpolation
 		{
 			// value1 + (value2 - value1) * percent. A percent outside 0..1 extrapolates, because
 			// nothing clamps it.
-			return ar.Add(value1, ar.Scale(ar.Subtract(value2, value1), percent));
+			return calculator.Add(value1, calculator.Scale(calculator.Subtract(value2, value1), percent));
 		}
 
 		/// <summary>
@@ -406,7 +406,7 @@ namespace Brivelin.CyMath.Interpolation
 				int i;
 				for (i = values.Offset + 1; i < values.Offset + values.Count; ++i)
 				{
-					linearIntervalSize = ar.IntervalSize(values.Array[i - 1], values.Array[i]);
+					linearIntervalSize = calculator.IntervalSize(values.Array[i - 1], values.Array[i]);
 					arcLength += linearIntervalSize;
 					if (arcLength >= distance)
 						break;
@@ -447,7 +447,7 @@ namespace Brivelin.CyMath.Interpolation
 			{
 				// Truncation snaps percent to steps of 1/250. Percent must lie in 0..1, or the
 				// index leaves the table.
-				factor = L[(int)(250 * percent)];
+				factor = cosineTable[(int)(250 * percent)];
 			}
 			else
 			{
@@ -473,7 +473,7 @@ namespace Brivelin.CyMath.Interpolation
 			double fpercent;
 			if (UseLookupTables)
 			{
-				fpercent = L[(int)(250 * percent)];
+				fpercent = cosineTable[(int)(250 * percent)];
 			}
 			else
 			{
@@ -496,7 +496,7 @@ namespace Brivelin.CyMath.Interpolation
 			double fpercent;
 			if (UseLookupTables)
 			{
-				fpercent = L[(int)(250 * percent)];
+				fpercent = cosineTable[(int)(250 * percent)];
 			}
 			else
 			{
@@ -514,7 +514,7 @@ namespace Brivelin.CyMath.Interpolation
 			double fpercent;
 			if (UseLookupTables)
 			{
-				fpercent = L[(int)(250 * percent)];
+				fpercent = cosineTable[(int)(250 * percent)];
 			}
 			else
 			{
@@ -529,7 +529,7 @@ namespace Brivelin.CyMath.Interpolation
 			double fpercent;
 			if (UseLookupTables)
 			{
-				fpercent = L[(int)(250 * percent)];
+				fpercent = cosineTable[(int)(250 * percent)];
 			}
 			else
 			{
@@ -544,7 +544,7 @@ namespace Brivelin.CyMath.Interpolation
 			double fpercent;
 			if (UseLookupTables)
 			{
-				fpercent = L[(int)(250 * percent)];
+				fpercent = cosineTable[(int)(250 * percent)];
 			}
 			else
 			{
@@ -558,7 +558,7 @@ namespace Brivelin.CyMath.Interpolation
 			double fpercent;
 			if (UseLookupTables)
 			{
-				fpercent = L[(int)(250 * percent)];
+				fpercent = cosineTable[(int)(250 * percent)];
 			}
 			else
 			{
@@ -584,7 +584,7 @@ namespace Brivelin.CyMath.Interpolation
 			double percent2 = percent * percent;
 			double invpercent = 1.0 - percent;
 			double invpercent2 = invpercent * invpercent;
-			return ar.Add(ar.Add(ar.Scale(value1, invpercent2), ar.Scale(value2, 2.0 * invpercent * percent)), ar.Scale(value3, percent2));
+			return calculator.Add(calculator.Add(calculator.Scale(value1, invpercent2), calculator.Scale(value2, 2.0 * invpercent * percent)), calculator.Scale(value3, percent2));
 		}
 
 		/// <summary>
@@ -604,8 +604,8 @@ namespace Brivelin.CyMath.Interpolation
 			double invpercent = 1.0 - percent;
 			double invpercent3 = invpercent * invpercent * invpercent;
 			double percent3 = percent * percent * percent;
-			return ar.Add(ar.Add(ar.Scale(value1, invpercent3), ar.Scale(value2, 3.0 * percent * invpercent * invpercent)), ar.Add(ar.Scale(value3, 3 * percent * percent
-				* invpercent), ar.Scale(value4, percent3)));
+			return calculator.Add(calculator.Add(calculator.Scale(value1, invpercent3), calculator.Scale(value2, 3.0 * percent * invpercent * invpercent)), calculator.Add(calculator.Scale(value3, 3 * percent * percent
+				* invpercent), calculator.Scale(value4, percent3)));
 		}
 
 		public T Bezier(ArraySegment<T> values, double percent)
@@ -669,7 +669,7 @@ namespace Brivelin.CyMath.Interpolation
 							n3--;
 						}
 					}
-					result = ar.Add(result, ar.Scale(values.Array[values.Offset + i], b));
+					result = calculator.Add(result, calculator.Scale(values.Array[values.Offset + i], b));
 				}
 				return result;
 			}
@@ -687,8 +687,8 @@ namespace Brivelin.CyMath.Interpolation
 			double percent3 = percent2 * percent;
 			// Cubic Hermite basis h00, h01, h10 and h11. The tangents are weighted as given, with
 			// no scaling by span length.
-			return ar.Add(ar.Add(ar.Scale(value1, 2.0 * percent3 - 3.0 * percent2 + 1.0), ar.Scale(value2, -2.0 * percent3 + 3.0 * percent2)), ar.Add(ar.Scale(tangent1, percent3
-				- 2.0 * percent2 + percent), ar.Scale(tangent2, percent3 - percent2)));
+			return calculator.Add(calculator.Add(calculator.Scale(value1, 2.0 * percent3 - 3.0 * percent2 + 1.0), calculator.Scale(value2, -2.0 * percent3 + 3.0 * percent2)), calculator.Add(calculator.Scale(tangent1, percent3
+				- 2.0 * percent2 + percent), calculator.Scale(tangent2, percent3 - percent2)));
 		}
 
 		public T Hermite(ArraySegment<T> values, ArraySegment<T> tangents, double percent)
