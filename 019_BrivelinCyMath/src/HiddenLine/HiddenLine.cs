@@ -174,10 +174,10 @@ namespace Brivelin.CyMath.HiddenLine
 				scale = 1.0;
 				break;
 			}
-			tolerance = 0.0001 * scale;
-			upperLimit = 0.9999 * scale;
-			epsilon = 1E-08 * scale;
-			depthTolerance = 0.01 * scale;
+			tolerance = BaseTolerance * scale;
+			upperLimit = BaseUpperLimit * scale;
+			epsilon = BaseEpsilon * scale;
+			depthTolerance = BaseDepthTolerance * scale;
 		}
 
 		/// <summary>
