@@ -152,8 +152,8 @@ namespace A
           alstr = base.ReadTokens();
 
           k = Convert.ToInt32(alstr[1]);
-          // The section index from token 1 selects the type. Code 1 is H, 3 is W, and any other is
-          // U. An index outside 1..num throws.
+          // The section index from token 1 selects the type. Code 1 is FixedTemperature, 3 is
+          // Convection, and any other is HeatFlux. An index outside 1..num throws.
           switch (secTypes[k])
           {
             case 1:
