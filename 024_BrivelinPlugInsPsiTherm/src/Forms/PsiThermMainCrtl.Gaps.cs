@@ -11,9 +11,9 @@ using Infragistics.Win.UltraWinEditors;
 namespace Brivelin.PlugIns.PsiTherm.Forms
 {
 	/// <summary>
-	/// What the main control's files (.cs: the module page; .2: data exchange and drawing and
-	/// calculation handlers; .3: fRsi, isotherm and printout handlers) use and no file holds: the
-	/// named controls of .2/.3 and their layout (the only InitializeComponent, .4, is of another
+	/// What the main control's files (.cs: the module page; .DataExchange: data exchange and drawing and
+	/// calculation handlers; .EventHandlers: fRsi, isotherm and printout handlers) use and no file holds: the
+	/// named controls of .DataExchange/.EventHandlers and their layout (the only InitializeComponent, .OtherVersionDesigner, is of another
 	/// version), the raise helpers and the confirmations. Texts of controls are their names.
 	/// </summary>
 	public partial class PsiThermMainCrtl
