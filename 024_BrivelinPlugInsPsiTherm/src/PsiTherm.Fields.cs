@@ -9,7 +9,7 @@ namespace Brivelin.PlugIns.PsiTherm
 {
     /// <summary>
     /// The plug-in's state under the names its other parts read. The licence, handler and panel parts
-    /// (PsiTherm.3 to .6, PsiThermV3M) and Initialize (PsiTherm.2) name the fields PsiTherm.cs
+    /// (PsiTherm.LicensingAndDocuments, .DetailViews, .Calculation, .Tools, PsiThermV3M) and Initialize (PsiTherm.Initialize) name the fields PsiTherm.cs
     /// declares under other names; each name here is that field. What no file declares is declared
     /// here: the licence data, the tool picture indexes (their pictures are not in the sources, so
     /// each shows the plug-in picture, index 0) and the registry id of the module file type.

@@ -9,7 +9,7 @@ using Brivelin.PlugIns.PsiTherm.Elements;
 namespace Brivelin.PlugIns.PsiTherm
 {
     /// <summary>
-    /// The members Initialize (PsiTherm.2) names that no other part holds: its start step (the licence data read), the check
+    /// The members Initialize (PsiTherm.Initialize) names that no other part holds: its start step (the licence data read), the check
     /// of the boundary table's path, and the tool and menu handlers, each passed on to the part that
     /// does the job (the detail from the active drawing, a new detail view, the section library, the
     /// U-value section tool, the detail's drawing options panel for the render tools).
