@@ -60,18 +60,18 @@ namespace A
 
         public abstract bool Generate();
 
-        public abstract HeatConduction2D CreateSolver2D2Mats(FE side);
+        public abstract HeatConduction2D CreateSolver2D2Mats(SolverValue side);
 
-        public abstract HeatConduction2D CreateSolver2D2Mats(FE side, bool checkOnly, out List<MeshEdge> errMsgs);
+        public abstract HeatConduction2D CreateSolver2D2Mats(SolverValue side, bool checkOnly, out List<MeshEdge> errMsgs);
 
-        public abstract IFvmHeat2D CreateFVMSolver(FE side);
+        public abstract IFvmHeat2D CreateFVMSolver(SolverValue side);
 
-        public override IFvmHeat2D CreateFvmHeat(FE side)
+        public override IFvmHeat2D CreateFvmHeat(SolverValue side)
         {
             return CreateFVMSolver(side);
         }
 
-        public override HeatConduction2D CreateHeatConduction(FE side)
+        public override HeatConduction2D CreateHeatConduction(SolverValue side)
         {
             return CreateSolver2D2Mats(side);
         }

@@ -526,15 +526,15 @@ class GridCollectorBase : ConductionTask {
     }
   }
 
-  public override HeatConduction2D CreateSolver2D2Mats(FE side) {
+  public override HeatConduction2D CreateSolver2D2Mats(SolverValue side) {
     throw new Exception(ProgID.L(32747));
   }
 
-  public override HeatConduction2D CreateSolver2D2Mats(FE side, bool checkOnly, out List<MeshEdge> errMsgs) {
+  public override HeatConduction2D CreateSolver2D2Mats(SolverValue side, bool checkOnly, out List<MeshEdge> errMsgs) {
     throw new Exception(ProgID.L(32747));
   }
 
-  public override IFvmHeat2D CreateFVMSolver(FE side) {
+  public override IFvmHeat2D CreateFVMSolver(SolverValue side) {
     try {
       IFvmHeat2D solver = FvmHeat.CreateHeatSolver2D();
       
@@ -583,7 +583,7 @@ class GridCollectorBase : ConductionTask {
       
       // use common tangential and normal unit vector for lines 
       List<NE> currLines = null;
-      if (side == FE.M) {
+      if (side == SolverValue.FValue) {
         currLines = VerticalLines;
       } else {
         currLines = HorizontalLines;

@@ -600,10 +600,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
       {
         // The solver variant depends on the calculation type, psi value or f value.
         case ePsiThermTypeOfCalculation.psiValue:
-          RT = FvmHeat2D = this.Mesh.CreateFvmHeat(A.FE.L);
+          RT = FvmHeat2D = this.Mesh.CreateFvmHeat(A.SolverValue.PsiValue);
           break;
         case ePsiThermTypeOfCalculation.fValue:
-          RT = FvmHeat2D = this.Mesh.CreateFvmHeat(A.FE.M);
+          RT = FvmHeat2D = this.Mesh.CreateFvmHeat(A.SolverValue.FValue);
           break;
       }
       return RT;

@@ -123,11 +123,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 switch (this.PsiProps.CalcType)
                 {
                     case ePsiThermTypeOfCalculation.psiValue: // PsiValue calculation
-                        femHeat = this.mesh2D.CreateHeatConduction(A.FE.L);
+                        femHeat = this.mesh2D.CreateHeatConduction(A.SolverValue.PsiValue);
                         resultsPsiCalc = new ResultPsiValuesClass();
                         break;
                     case ePsiThermTypeOfCalculation.fValue: // F-Value calculation
-                        femHeat = this.mesh2D.CreateHeatConduction(A.FE.M);
+                        femHeat = this.mesh2D.CreateHeatConduction(A.SolverValue.FValue);
                         resultsFValCalc = new ResultFValuesClass();
                         break;
                 }
@@ -542,7 +542,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
             // Innenseite Mindest-Flächentemperatur suchen
             // The f-value solver got the f-value lines (SubBoundaries, as the mesh hands them on for
-            // FE.M); their section numbers are the ones the flow entries carry.
+            // SolverValue.FValue); their section numbers are the ones the flow entries carry.
             foreach (NE node in this.mesh2D.SubBoundaries)
             {
                 BoundaryFlowEntry flowLine = SearchSector(modulBoundaryFlowEntries, node); // BoundaryFlowEntry

@@ -237,7 +237,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                     {
                         SetLineTemperature(line, RoomOf(line) == room.RoomID ? 1.0 : 0.0);
                     }
-                    DraraLio.HeatConduction2D heat = this.mesh2D.CreateHeatConduction(A.FE.L);
+                    DraraLio.HeatConduction2D heat = this.mesh2D.CreateHeatConduction(A.SolverValue.PsiValue);
                     if (heat == null || !heat.ExternStep005_Solve())
                     {
                         continue;
@@ -340,10 +340,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             switch (PsiProps.CalcType)
             {
                 case ePsiThermTypeOfCalculation.psiValue:
-                    this.FemHeat2D = this.Mesh.CreateHeatConduction(A.FE.L);
+                    this.FemHeat2D = this.Mesh.CreateHeatConduction(A.SolverValue.PsiValue);
                     break;
                 case ePsiThermTypeOfCalculation.fValue:
-                    this.FemHeat2D = this.Mesh.CreateHeatConduction(A.FE.M);
+                    this.FemHeat2D = this.Mesh.CreateHeatConduction(A.SolverValue.FValue);
                     break;
             }
             return this.FemHeat2D;

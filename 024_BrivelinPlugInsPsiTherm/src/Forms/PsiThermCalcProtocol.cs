@@ -228,11 +228,11 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             switch (detail.PsiProps.CalcType)
             {
                 case ePsiThermTypeOfCalculation.psiValue:
-                    detail.FvmHeat2D = detail.Mesh.CreateFvmHeat(A.FE.L);
+                    detail.FvmHeat2D = detail.Mesh.CreateFvmHeat(A.SolverValue.PsiValue);
                     detail.ResultsPsiCalc = new ResultPsiValuesClass();
                     break;
                 case ePsiThermTypeOfCalculation.fValue:
-                    detail.FvmHeat2D = detail.Mesh.CreateFvmHeat(A.FE.M);
+                    detail.FvmHeat2D = detail.Mesh.CreateFvmHeat(A.SolverValue.FValue);
                     detail.ResultsFValCalc = new ResultFValuesClass();
                     break;
             }

@@ -196,7 +196,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// boundary lines of the calculation (Boundaries for the psi value, SubBoundaries for the f
         /// value; edges on none are adiabatic).
         /// </summary>
-        private HeatConduction2D T(FE detail, bool lettering, out List<MeshEdge> borderNodes)
+        private HeatConduction2D T(SolverValue detail, bool lettering, out List<MeshEdge> borderNodes)
         {
             borderNodes = new List<MeshEdge>();
             AssignElementsToModules();
@@ -226,7 +226,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     SetElement(heat, i + 1, ref index, element, detail, false);
                 }
             }
-            SetBoundaries(detail == FE.M ? SubBoundaries : Boundaries, heat, borderNodes, lettering);
+            SetBoundaries(detail == SolverValue.FValue ? SubBoundaries : Boundaries, heat, borderNodes, lettering);
             return heat;
         }
     }

@@ -1911,12 +1911,12 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             return node;
         }
 
-        public virtual IFvmHeat2D CreateFvmHeat(FE detail)
+        public virtual IFvmHeat2D CreateFvmHeat(SolverValue detail)
         {
             return null;
         }
 
-        public virtual HeatConduction2D CreateHeatConduction(FE detail)
+        public virtual HeatConduction2D CreateHeatConduction(SolverValue detail)
         {
             List<MeshEdge> borderNodes = null;
             return T(detail, true, out borderNodes);
@@ -2163,7 +2163,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Überträgt ein Element als ein oder zwei Dreiecke an den Löser
         /// </summary>
-        private static void SetElement(HeatConduction2D heat, int material, ref int index, MeshElement element, FE detail, bool flag)
+        private static void SetElement(HeatConduction2D heat, int material, ref int index, MeshElement element, SolverValue detail, bool flag)
         {
             if (element.Edges.Length == 3)
             {
