@@ -437,7 +437,7 @@ Logging.Log(null, ex.StackTrace, LoggingType.Error);
 return new System.Drawing.Bitmap(typeof(PsiTherm), TF.L(29628));
 }
 }
-public static System.Drawing.Bitmap L(CE bitmapType,IView view){System.Drawing.Bitmap bitmap=null;try{
+public static System.Drawing.Bitmap L(PrintoutPicture bitmapType,IView view){System.Drawing.Bitmap bitmap=null;try{
 ViewMap2D viewMap = (view.ViewMap as ViewMap2D);
 ViewMan2D viewMan = (view.ViewMap.ViewMan as ViewMan2D);
 // Returns null when there is no detail. Every other failure returns the fallback picture.
@@ -461,8 +461,8 @@ PsiExportController.L(viewMap, viewMan, detail, printBox, bounds, out pixelWidth
 
 Brivelin.CyCore.Visibility visibility = renderer.ViewMan.ViewVisibilities;
 switch (bitmapType) { 
-case CE.L: 
-// Each picture type starts from no visible types and adds only what it shows, except CE.M and the
+case PrintoutPicture.Layout: 
+// Each picture type starts from no visible types and adds only what it shows, except PrintoutPicture.Measure and the
 // default case.
 visibility.SetNoTypesVisible();
 visibility.SetBaseObjectTypeVisible(typeof(Brivelin.PlugIns.PsiTherm.Elements.Boundarys.BoundaryElement));
@@ -477,7 +477,7 @@ detail.PsiProps.DrawSchematicRepresentation = true;
 detail.PsiProps.DrawFillElements = true;
 detail.PsiProps.DrawHeatSourceLetterings = true;
 break; 
-case CE.P: 
+case PrintoutPicture.ThermalMesh: 
 visibility.SetNoTypesVisible();
 visibility.SetBaseObjectTypeVisible(typeof(Brivelin.PlugIns.PsiTherm.Elements.SuperElements.SuperElementPoly));
 visibility.SetBaseObjectTypeVisible(typeof(Brivelin.PlugIns.PsiTherm.Elements.SuperElements.SuperElementRect));
@@ -498,8 +498,8 @@ detail.PsiProps.DrawFillElements = false;
 detail.PsiProps.DrawFillTransparentFactor = 0.7;
 detail.PsiProps.DrawHeatSourceLetterings = false;
 break;
-case CE.M: 
-// CE.M starts from the current view's exclusions instead of hiding everything, then forces the
+case PrintoutPicture.Measure: 
+// PrintoutPicture.Measure starts from the current view's exclusions instead of hiding everything, then forces the
 // detail's geometry and colouring types visible.
 visibility.ExcludedBaseObjectTypes.Clear();
 visibility.ExcludedBaseObjectTypes.AddRange(viewMan.ViewVisibilities.ExcludedBaseObjectTypes);
@@ -530,7 +530,7 @@ detail.PsiProps.DrawFillElements = true;
 detail.PsiProps.DrawHeatFlow = false;
 detail.PsiProps.DrawHeatSourceLetterings = false;
 break; 
-case CE.T: 
+case PrintoutPicture.PsiResults: 
 visibility.SetNoTypesVisible();
 visibility.SetBaseObjectTypeVisible(typeof(Brivelin.PlugIns.PsiTherm.Elements.SuperElements.SuperElementPoly));
 visibility.SetBaseObjectTypeVisible(typeof(Brivelin.PlugIns.PsiTherm.Elements.SuperElements.SuperElementRect));
@@ -554,7 +554,7 @@ detail.PsiProps.DrawSchematicRepresentation = true;
 detail.PsiProps.DrawFillElements = false;
 detail.PsiProps.DrawHeatSourceLetterings = false;
 break; 
-case CE.W: 
+case PrintoutPicture.HeatFlow: 
 visibility.SetNoTypesVisible();
 visibility.SetBaseObjectTypeVisible(typeof(Brivelin.PlugIns.PsiTherm.Elements.SuperElements.SuperElementPoly));
 visibility.SetBaseObjectTypeVisible(typeof(Brivelin.PlugIns.PsiTherm.Elements.SuperElements.SuperElementRect));
@@ -581,10 +581,10 @@ detail.PsiProps.DrawHeatFlow = true;
 detail.PsiProps.DrawHeatFlowTransparentFactor = 0.7;
 detail.PsiProps.DrawHeatSourceLetterings = false;
 break; 
-// CE.H and CE.U leave the renderer's visibility and the draw flags exactly as they were created.
-case CE.H: 
+// PrintoutPicture.Results and PrintoutPicture.None leave the renderer's visibility and the draw flags exactly as they were created.
+case PrintoutPicture.Results: 
 break; 
-case CE.U: 
+case PrintoutPicture.None: 
 break; 
 // Unknown picture types show every object type.
 default: 
@@ -647,7 +647,7 @@ return new System.Drawing.Bitmap(typeof(PsiTherm), TF.L(29628));
 /// Like the picture-type overload, but visibility and display mode come from the given picture
 /// settings.
 /// </summary>
-public static System.Drawing.Bitmap L(PictureSettingProperties pictureSettings,IView view){CE bitmapType=(CE)pictureSettings.BitmapType;System.Drawing.Bitmap bitmap=null;try{
+public static System.Drawing.Bitmap L(PictureSettingProperties pictureSettings,IView view){PrintoutPicture bitmapType=(PrintoutPicture)pictureSettings.BitmapType;System.Drawing.Bitmap bitmap=null;try{
 ViewMap2D viewMap = (view.ViewMap as ViewMap2D);
 ViewMan2D viewMan = (view.ViewMap.ViewMan as ViewMan2D);
 PsiDetailElement detail = PsiDetailElement.Find(viewMap.ViewFoil.BaseObjectList);
@@ -685,16 +685,16 @@ PsiDetailElement.SetVisibleObjectTypesByPictureSettingProperties(visibility, sav
 visibility.SetBaseObjectTypeVisible(typeof(Brivelin.PlugIns.PsiTherm.Elements.SuperElements.SuperCrossSecElement));
 visibility.SetBaseObjectTypeInvisible(typeof(Brivelin.PlugIns.PsiTherm.Elements.PsiPrintBoxElement));
 switch (bitmapType) { 
-case CE.L: 
+case PrintoutPicture.Layout: 
 break; 
-case CE.T: 
+case PrintoutPicture.PsiResults: 
 break; 
 default: 
 detail.PsiProps.DrawFillTransparentFactor = 0.7;
 break; 
 }
-// Heat source elements are drawn only for the CE.L picture type. Every other type turns them off.
-if (bitmapType!=CE.L)
+// Heat source elements are drawn only for the PrintoutPicture.Layout picture type. Every other type turns them off.
+if (bitmapType!=PrintoutPicture.Layout)
 {
 detail.PsiProps.DrawHeatSourceElements = false;
 }

@@ -100,11 +100,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 		/// </summary>
 		private Color[] drawFreeIsoColor = new Color[]{Color.Red,Color.Blue};
 
-		private PictureSettingProperties pictureHatched = new PictureSettingProperties( typeof( PictureSettingProperties), 0, (PictureSetting.BitmapType)A.CE.M); //SurfaceType.Hatched
-		private PictureSettingProperties pictureGradient = new PictureSettingProperties( typeof( PictureSettingProperties), 0, (PictureSetting.BitmapType)A.CE.P); //SurfaceType.Gradient
-		private PictureSettingProperties pictureBoundary = new PictureSettingProperties( typeof( PictureSettingProperties), 0, (PictureSetting.BitmapType)A.CE.L); //SurfaceType.Boundary
-		private PictureSettingProperties pictureIsotherm = new PictureSettingProperties( typeof( PictureSettingProperties), 0, (PictureSetting.BitmapType)A.CE.T); //SurfaceType.IsothermColored
-		private PictureSettingProperties pictureHeatFlow = new PictureSettingProperties( typeof( PictureSettingProperties), 0, (PictureSetting.BitmapType)A.CE.W); //SurfaceType.HeatFlowOneColor
+		private PictureSettingProperties pictureHatched = new PictureSettingProperties( typeof( PictureSettingProperties), 0, (PictureSetting.BitmapType)A.PrintoutPicture.Measure); //SurfaceType.Hatched
+		private PictureSettingProperties pictureGradient = new PictureSettingProperties( typeof( PictureSettingProperties), 0, (PictureSetting.BitmapType)A.PrintoutPicture.ThermalMesh); //SurfaceType.Gradient
+		private PictureSettingProperties pictureBoundary = new PictureSettingProperties( typeof( PictureSettingProperties), 0, (PictureSetting.BitmapType)A.PrintoutPicture.Layout); //SurfaceType.Boundary
+		private PictureSettingProperties pictureIsotherm = new PictureSettingProperties( typeof( PictureSettingProperties), 0, (PictureSetting.BitmapType)A.PrintoutPicture.PsiResults); //SurfaceType.IsothermColored
+		private PictureSettingProperties pictureHeatFlow = new PictureSettingProperties( typeof( PictureSettingProperties), 0, (PictureSetting.BitmapType)A.PrintoutPicture.HeatFlow); //SurfaceType.HeatFlowOneColor
 		
 		private bool calcCheckConvergence = true;
 		private bool calcAdaptiveTopologyOptimization = true;
