@@ -2170,7 +2170,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 heat.ExternStep004_SetElement(index++, element.Edges[0].Start.ik + 1, element.Edges[1].Start.ik + 1, element.Edges[2].Start.ik + 1, material, flag);
                 // hb records the solver index or indices of the triangles created from this
                 // element.
-                element.Tag = new VE(index - 1);
+                element.Tag = new SolverTriangles(index - 1);
                 return;
             }
             if (element.Edges.Length == 4)
@@ -2184,12 +2184,12 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 {
                     heat.ExternStep004_SetElement(index++, element.Edges[0].Start.ik + 1, element.Edges[1].Start.ik + 1, element.Edges[2].Start.ik + 1, material, flag);
                     heat.ExternStep004_SetElement(index++, element.Edges[2].Start.ik + 1, element.Edges[3].Start.ik + 1, element.Edges[0].Start.ik + 1, material, flag);
-                    element.Tag = new VE(index - 2, index - 1);
+                    element.Tag = new SolverTriangles(index - 2, index - 1);
                     return;
                 }
                 heat.ExternStep004_SetElement(index++, element.Edges[0].Start.ik + 1, element.Edges[1].Start.ik + 1, element.Edges[3].Start.ik + 1, material, flag);
                 heat.ExternStep004_SetElement(index++, element.Edges[1].Start.ik + 1, element.Edges[2].Start.ik + 1, element.Edges[3].Start.ik + 1, material, flag);
-                element.Tag = new VE(index - 2, index - 1);
+                element.Tag = new SolverTriangles(index - 2, index - 1);
                 return;
             }
             throw new Exception(TF.L(32696) + element.Edges.Length.ToString());

@@ -1,16 +1,16 @@
 namespace A
 {
     /// <summary>The numbers of the solver triangles an element was handed on as (one or two).</summary>
-    internal class VE
+    internal class SolverTriangles
     {
         public int[] Triangles;
 
-        public VE(int triangle)
+        public SolverTriangles(int triangle)
         {
             Triangles = new[] { triangle };
         }
 
-        public VE(int first, int second)
+        public SolverTriangles(int first, int second)
         {
             Triangles = new[] { first, second };
         }
