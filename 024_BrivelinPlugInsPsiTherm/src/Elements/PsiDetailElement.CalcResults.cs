@@ -734,7 +734,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
 
 
             string description = args.description;
-            switch (MF.L(description))
+            switch (TextHash.Compute(description))
             {
                 case 1828464796:
                     if (description == TF.L(31940))

@@ -4,9 +4,9 @@ namespace A
     /// The string hash the detail's event switches route a text by (FNV-1a, 32 bits); each case
     /// then compares the text itself.
     /// </summary>
-    internal static class MF
+    internal static class TextHash
     {
-        internal static uint L(string text)
+        internal static uint Compute(string text)
         {
             uint hash = 2166136261u;
             if (text != null)
