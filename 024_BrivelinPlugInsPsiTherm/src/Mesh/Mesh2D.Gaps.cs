@@ -130,9 +130,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// without being the same edge (a node of the neighbour inside the edge): each with those
         /// edges, where one end of the first lies inside the edge.
         /// </summary>
-        private List<RV> api(List<MeshEdge> bordNodes)
+        private List<BorderEdgeSplit> api(List<MeshEdge> bordNodes)
         {
-            List<RV> lines = new List<RV>();
+            List<BorderEdgeSplit> lines = new List<BorderEdgeSplit>();
             foreach (MeshEdge edge in bordNodes)
             {
                 if (edge.Length < mc_eps_lin)
@@ -156,7 +156,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     continue;
                 }
                 onEdge.Sort((x, y) => edge.GetParameter(x.End).CompareTo(edge.GetParameter(y.End)));
-                SortBorderLines(lines, new RV(edge, onEdge));
+                SortBorderLines(lines, new BorderEdgeSplit(edge, onEdge));
             }
             return lines;
         }

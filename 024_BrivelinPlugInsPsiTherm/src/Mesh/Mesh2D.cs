@@ -329,10 +329,10 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
 
                 #region Determine BorderLine
                 List<MeshEdge> bEle;
-                List<RV> ExtraLine;
+                List<BorderEdgeSplit> ExtraLine;
                 bool bTransformElements = false;
                 bEle = new List<MeshEdge>();
-                ExtraLine = new List<RV>();
+                ExtraLine = new List<BorderEdgeSplit>();
                 // The first pass gathers unlinked border edges, longest first, and the extra lines
                 // that cut them.
                 BorderElements(out bEle, out ExtraLine);
@@ -360,11 +360,11 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     {
                         List<MeshElement> tmpl = new List<MeshElement>();
 
-                        foreach (RV rv in ExtraLine)
+                        foreach (BorderEdgeSplit rv in ExtraLine)
                         {
-                            MeshElement e = rv.L.Element;
+                            MeshElement e = rv.Edge.Element;
                             e.Tag = null;
-                            List<MeshElement> lNeu = e.Split(rv.L, rv.il);
+                            List<MeshElement> lNeu = e.Split(rv.Edge, rv.EdgesOnIt);
                             if (lNeu != null & lNeu.Count > 0)
                             {
                                 e.Tag = lNeu;
@@ -1270,7 +1270,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             }
         }
 
-        private void BorderElements(out List<MeshEdge> bordNodes, out List<RV> ExtraLine)
+        private void BorderElements(out List<MeshEdge> bordNodes, out List<BorderEdgeSplit> ExtraLine)
         {
             if (isModule)
             {
@@ -1320,7 +1320,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// </summary>
         /// <param name="ExtraLine"></param>
         /// <param name="atTime"></param>
-        private void SplitExLines(  List<RV> ExtraLine, out bool atTime)
+        private void SplitExLines(  List<BorderEdgeSplit> ExtraLine, out bool atTime)
         {
             if (this.isModule)
             {
@@ -1330,9 +1330,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
 
             List<MeshElement> tmpRec = new List<MeshElement>();
             List<MeshElement> atel = new List<MeshElement>();
-            foreach( RV vr in ExtraLine )
+            foreach( BorderEdgeSplit vr in ExtraLine )
             {
-                MeshElement elem = vr.L.Element;
+                MeshElement elem = vr.Edge.Element;
 
                 foreach (MeshEdge p in elem.Edges)
                 {
@@ -1354,7 +1354,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                         {
                             foreach (MeshEdge point in rec.Edges)
                             {
-                                if (vr.L.Overlaps(point))
+                                if (vr.Edge.Overlaps(point))
                                 {
                                     elpoint = point;
                                     break;
@@ -1381,7 +1381,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 }
                 else
                 {
-                    List< MeshElement > lnew = elem.Split(vr.L, vr.il) ;
+                    List< MeshElement > lnew = elem.Split(vr.Edge, vr.EdgesOnIt) ;
                     
                     // A split that returns a single element leaves Elements unchanged.
                     if(lnew.Count > 1 )
@@ -1605,10 +1605,10 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Nimmt die Linie auf, wenn genau ein Endpunkt innerhalb der Kante liegt
         /// </summary>
-        private static void SortBorderLines( List<RV> lines, RV rv )
+        private static void SortBorderLines( List<BorderEdgeSplit> lines, BorderEdgeSplit rv )
         {
-            MeshEdge cliner = rv.L;
-            MeshEdge cBRO = rv.il[0];
+            MeshEdge cliner = rv.Edge;
+            MeshEdge cBRO = rv.EdgesOnIt[0];
 
             // The projection parameter times the edge length gives the distance of each line end
             // along the edge.
