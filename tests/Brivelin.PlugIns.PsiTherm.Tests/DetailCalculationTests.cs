@@ -278,7 +278,7 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
                 Assert.NotNull(room.FemPlot);
             }
             // The boundaries keep their own temperatures.
-            Assert.Equal(20.0, detail.Mesh.Boundaries.Max(line => line.M), 6);
+            Assert.Equal(20.0, detail.Mesh.Boundaries.Max(line => line.Value2), 6);
         }
 
         // A zone moved by a plain translation keeps the order of its outline, as its bound polys do (the outline was

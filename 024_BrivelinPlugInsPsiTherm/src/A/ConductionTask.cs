@@ -33,12 +33,12 @@ namespace A
             get { return psidetail; }
         }
 
-        internal List<NE> HorizontalLines
+        internal List<BoundaryLine> HorizontalLines
         {
             get { return Boundaries; }
         }
 
-        internal List<NE> VerticalLines
+        internal List<BoundaryLine> VerticalLines
         {
             get { return SubBoundaries; }
         }

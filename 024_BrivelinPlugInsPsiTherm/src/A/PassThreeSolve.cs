@@ -582,13 +582,13 @@ class GridCollectorBase : ConductionTask {
 			}
       
       // use common tangential and normal unit vector for lines 
-      List<NE> currLines = null;
+      List<BoundaryLine> currLines = null;
       if (side == SolverValue.FValue) {
         currLines = VerticalLines;
       } else {
         currLines = HorizontalLines;
       }
-      foreach (NE neLine in currLines) {
+      foreach (BoundaryLine neLine in currLines) {
         neLine.BC_CellPairList.Clear();
         Vector2 richt = neLine.myLine.p2-neLine.myLine.p1;
         IFvmBoundary bc = FvmHeat.CreateBoundary(richt.x, richt.y);
@@ -630,7 +630,7 @@ class GridCollectorBase : ConductionTask {
         BCCoords[1].y =  BCCoords[0].y;
         BCCoords[3].x = BCCoords[0].x;
         BCCoords[3].y = BCCoords[2].y;
-        foreach (NE neLine in currLines) {
+        foreach (BoundaryLine neLine in currLines) {
           if (NEPointIntersection(neLine.myLine, BCCoords)) {
             solver.Step005_SetBoundaryCell(aBoundCell.BCCell.I, aBoundCell.BCCell.J, neLine.BC_Index);
           }

@@ -149,7 +149,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
             // so that earlier sum is printed nowhere and used nowhere.
             double GetRsFactor = 0.0;
 
-            foreach (NE node in mesh2D.Boundaries)
+            foreach (BoundaryLine node in mesh2D.Boundaries)
             {
                 BoundaryFlowEntry be = SearchSector(boundFlowList, node);
 
@@ -158,11 +158,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                     continue;
 
 
-                if (!(node.gs is Boundarys.BoundaryElement))
+                if (!(node.Element is Boundarys.BoundaryElement))
                     continue;
 
 
-                Boundarys.BoundaryElement bElement = (node.gs as Boundarys.BoundaryElement);
+                Boundarys.BoundaryElement bElement = (node.Element as Boundarys.BoundaryElement);
 
 
                 if (bElement == null)
@@ -176,7 +176,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                 {
                     // Boundaries without properties still get their heat flow lettering, but they
                     // never add to the coupling sum.
-                    bElement.SetLetteringHeatflow(node.L, be.q);
+                    bElement.SetLetteringHeatflow(node.Line, be.q);
                     continue;
                 }
 
@@ -189,7 +189,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                             GetRsFactor += be.q;
                         break;
                 }
-                bElement.SetLetteringHeatflow(node.L, be.q);
+                bElement.SetLetteringHeatflow(node.Line, be.q);
             }
 
             totalHeatFlowAdiabat = GetRsFactor;
@@ -696,12 +696,12 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
         }
 
         /// <summary>
-        /// Returns the first flow entry whose sector matches the node's gr, or null. A negative gr
+        /// Returns the first flow entry whose sector matches the node's BoundaryNumber, or null. A negative BoundaryNumber
         /// means the node has no sector.
         /// </summary>
-        private static BoundaryFlowEntry SearchSector(List<DraraLio.Fem2DHeat.BoundaryFlowEntry> flowList, NE node)
+        private static BoundaryFlowEntry SearchSector(List<DraraLio.Fem2DHeat.BoundaryFlowEntry> flowList, BoundaryLine node)
         {
-            if (node.gr < 0)
+            if (node.BoundaryNumber < 0)
                 return null;
 
             BoundaryFlowEntry found;
@@ -711,7 +711,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
                 while (flowEnum.MoveNext())
                 {
                     DraraLio.Fem2DHeat.BoundaryFlowEntry entry = flowEnum.Current;
-                    if (entry.sec == node.gr)
+                    if (entry.sec == node.BoundaryNumber)
                     {
                         found = entry;
                         break;

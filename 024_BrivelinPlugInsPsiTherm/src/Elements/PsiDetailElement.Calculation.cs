@@ -543,7 +543,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             // Innenseite Mindest-Flächentemperatur suchen
             // The f-value solver got the f-value lines (SubBoundaries, as the mesh hands them on for
             // SolverValue.FValue); their section numbers are the ones the flow entries carry.
-            foreach (NE node in this.mesh2D.SubBoundaries)
+            foreach (BoundaryLine node in this.mesh2D.SubBoundaries)
             {
                 BoundaryFlowEntry flowLine = SearchSector(modulBoundaryFlowEntries, node); // BoundaryFlowEntry
                 if (flowLine == null)
@@ -551,14 +551,14 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                     continue;
                 }
 
-                BoundaryElement boundaryElement = node.gs as BoundaryElement;
+                BoundaryElement boundaryElement = node.Element as BoundaryElement;
                 if (boundaryElement == null)
                 {
                     // Sections attached to heat sources are collected here and removed after the
                     // loop, because the list must not change while it is being iterated. They are
                     // kept out of the thermograph values and the temperature-difference
                     // evaluation.
-                    if (node.gs is HeatSourceElement)
+                    if (node.Element is HeatSourceElement)
                     {
                         heatFlowEntriesToDelete.Add(flowLine);
                     }
@@ -595,7 +595,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                     }
                 }
                 
-                boundaryElement.SetLetteringHeatflow(node.L, flowLine.q);
+                boundaryElement.SetLetteringHeatflow(node.Line, flowLine.q);
             }
 
             // The frame correction applies only to replacement modules whose frame material is not

@@ -552,9 +552,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
                                     // Each segment is added to both lists with identical geometry,
                                     // so the two lists stay paired.
-                                    femInput.Boundaries.Add(new NE(new Line2(boundP1, boundP2), i_RS, R_S, T_A, boundEl));
+                                    femInput.Boundaries.Add(new BoundaryLine(new Line2(boundP1, boundP2), i_RS, R_S, T_A, boundEl));
                                     /*die effektiven Waerme- und Bezugstemperaturen*/
-                                    femInput.SubBoundaries.Add(new NE(new Line2(boundP1, boundP2), i_T, R_S_Akt, T_A_Akt, boundEl));
+                                    femInput.SubBoundaries.Add(new BoundaryLine(new Line2(boundP1, boundP2), i_T, R_S_Akt, T_A_Akt, boundEl));
 
                                 }
                             }
@@ -614,9 +614,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                                         continue;
                                     }
 
-                                    femInput.Boundaries.Add(new NE(new Line2(p1, p2), i_RSInt, R_SInt, R_SIntAkt, heatSourceElement));
+                                    femInput.Boundaries.Add(new BoundaryLine(new Line2(p1, p2), i_RSInt, R_SInt, R_SIntAkt, heatSourceElement));
                                     /*die effektiven Waerme- und Bezugstemperaturen*/
-                                    femInput.SubBoundaries.Add(new NE(new Line2(p1, p2), i_RSExt, R_SExtAkt, T_AAkt, heatSourceElement));
+                                    femInput.SubBoundaries.Add(new BoundaryLine(new Line2(p1, p2), i_RSExt, R_SExtAkt, T_AAkt, heatSourceElement));
                                 }
                             }
                         }

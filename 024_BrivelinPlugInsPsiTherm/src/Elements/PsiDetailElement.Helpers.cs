@@ -220,12 +220,12 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             List<double> ownTemperatures = new List<double>();
             // the room of each solver section (its first line's), the same for every room's run
             Dictionary<int, int> sectionRooms = new Dictionary<int, int>();
-            foreach (NE line in this.mesh2D.Boundaries)
+            foreach (BoundaryLine line in this.mesh2D.Boundaries)
             {
-                ownTemperatures.Add(line.go == 1 ? line.gp : line.M);
-                if (!sectionRooms.ContainsKey(line.gr))
+                ownTemperatures.Add(line.Type == 1 ? line.Value1 : line.Value2);
+                if (!sectionRooms.ContainsKey(line.BoundaryNumber))
                 {
-                    sectionRooms.Add(line.gr, RoomOf(line));
+                    sectionRooms.Add(line.BoundaryNumber, RoomOf(line));
                 }
             }
             try
@@ -233,7 +233,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 for (int i = 0; i < matrix.RoomList.Count; i++)
                 {
                     L2DRoomData room = matrix.RoomList[i];
-                    foreach (NE line in this.mesh2D.Boundaries)
+                    foreach (BoundaryLine line in this.mesh2D.Boundaries)
                     {
                         SetLineTemperature(line, RoomOf(line) == room.RoomID ? 1.0 : 0.0);
                     }
@@ -284,9 +284,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         }
 
         /// <summary>The room number of a boundary line's element (-1 for none, adiabatic lines included).</summary>
-        private static int RoomOf(NE line)
+        private static int RoomOf(BoundaryLine line)
         {
-            BoundaryElement boundary = line.gs as BoundaryElement;
+            BoundaryElement boundary = line.Element as BoundaryElement;
             if (boundary == null || boundary.BoundProps == null || boundary.BoundProps.BoundType == BoundaryType.adiabat)
             {
                 return -1;
@@ -295,15 +295,15 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         }
 
         /// <summary>The temperature of a line: the fixed one, or the air's under convection.</summary>
-        private static void SetLineTemperature(NE line, double temperature)
+        private static void SetLineTemperature(BoundaryLine line, double temperature)
         {
-            if (line.go == 1)
+            if (line.Type == 1)
             {
-                line.gp = temperature;
+                line.Value1 = temperature;
             }
-            else if (line.go == 3)
+            else if (line.Type == 3)
             {
-                line.M = temperature;
+                line.Value2 = temperature;
             }
         }
 

@@ -79,11 +79,11 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Liste der Randbedingungen
         /// </summary>
-        public List<NE> Boundaries = new List<NE>();
+        public List<BoundaryLine> Boundaries = new List<BoundaryLine>();
         /// <summary>
         /// Liste der Unterrandbedingungen
         /// </summary>
-        public List<NE> SubBoundaries = new List<NE>();
+        public List<BoundaryLine> SubBoundaries = new List<BoundaryLine>();
 
         protected PsiDetailElement psidetail;
         protected IView view;
@@ -1925,13 +1925,13 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Überträgt die Randkanten als Randbedingungen an den Löser und beschriftet die Randelemente
         /// </summary>
-        internal static void SetBoundaries(List<NE> boundaries, HeatConduction2D heat, List<MeshEdge> borderNodes, bool lettering)
+        internal static void SetBoundaries(List<BoundaryLine> boundaries, HeatConduction2D heat, List<MeshEdge> borderNodes, bool lettering)
         {
             List<MeshEdge> unassigned = new List<MeshEdge>();
             int boundaryNo, lineNo;
-            foreach (NE boundary in boundaries)
+            foreach (BoundaryLine boundary in boundaries)
             {
-                boundary.gq.Clear();
+                boundary.MeshEdges.Clear();
             }
             foreach (MeshEdge edge in borderNodes)
             {
@@ -1944,10 +1944,10 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 }
                 Vector2 p1 = edge.Start.L();
                 Vector2 p2 = edge.End.L();
-                NE found = FindBoundary(boundaries, p1, p2, tolerance);
+                BoundaryLine found = FindBoundary(boundaries, p1, p2, tolerance);
                 if (found != null)
                 {
-                    found.gq.Add(edge);
+                    found.MeshEdges.Add(edge);
                 }
                 else
                 {
@@ -1971,9 +1971,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
 
             if (lettering)
             {
-                foreach (NE boundary in boundaries)
+                foreach (BoundaryLine boundary in boundaries)
                 {
-                    BoundaryElement element = boundary.gs as BoundaryElement;
+                    BoundaryElement element = boundary.Element as BoundaryElement;
                     if (element != null)
                     {
                         element.LetteringList.Clear();
@@ -1981,9 +1981,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 }
             }
 
-            foreach (NE boundary in boundaries)
+            foreach (BoundaryLine boundary in boundaries)
             {
-                BoundaryElement element = boundary.gs as BoundaryElement;
+                BoundaryElement element = boundary.Element as BoundaryElement;
                 if (element != null && lettering)
                 {
                     if (element.LetteringList.Count < 1)
@@ -1992,16 +1992,16 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     }
                 }
                 // Boundaries without edges get no number and no lettering.
-                if (boundary.gq.Count > 0)
+                if (boundary.MeshEdges.Count > 0)
                 {
-                    boundary.gr = boundaryNo;
-                    foreach (MeshEdge edge in boundary.gq)
+                    boundary.BoundaryNumber = boundaryNo;
+                    foreach (MeshEdge edge in boundary.MeshEdges)
                     {
-                        heat.ExternStep004_SetBoundary(lineNo++, boundaryNo, edge.Start.ik + 1, edge.End.ik + 1, boundary.go, boundary.gp, boundary.M);
+                        heat.ExternStep004_SetBoundary(lineNo++, boundaryNo, edge.Start.ik + 1, edge.End.ik + 1, boundary.Type, boundary.Value1, boundary.Value2);
                     }
                     if (element != null && lettering)
                     {
-                        element.SetLettering(boundary.L, boundaryNo);
+                        element.SetLettering(boundary.Line, boundaryNo);
                     }
                     boundaryNo++;
                 }
@@ -2140,19 +2140,19 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Sucht die Randbedingung, auf deren Linie die Kante p1-p2 liegt
         /// </summary>
-        private static NE FindBoundary(List<NE> boundaries, Vector2 p1, Vector2 p2, double tolerance)
+        private static BoundaryLine FindBoundary(List<BoundaryLine> boundaries, Vector2 p1, Vector2 p2, double tolerance)
         {
-            foreach (NE boundary in boundaries)
+            foreach (BoundaryLine boundary in boundaries)
             {
-                if (Vector2.OverlapingTwoLines(p1, p2, boundary.L.p1, boundary.L.p2, tolerance, -tolerance))
+                if (Vector2.OverlapingTwoLines(p1, p2, boundary.Line.p1, boundary.Line.p2, tolerance, -tolerance))
                 {
                     return boundary;
                 }
-                if (p1.NearEqual(boundary.L.p1, tolerance) && p2.NearEqual(boundary.L.p2, tolerance))
+                if (p1.NearEqual(boundary.Line.p1, tolerance) && p2.NearEqual(boundary.Line.p2, tolerance))
                 {
                     return boundary;
                 }
-                if (p1.NearEqual(boundary.L.p2, tolerance) && p2.NearEqual(boundary.L.p1, tolerance))
+                if (p1.NearEqual(boundary.Line.p2, tolerance) && p2.NearEqual(boundary.Line.p1, tolerance))
                 {
                     return boundary;
                 }
