@@ -24,7 +24,7 @@ namespace A
         public object ir;
         public Mesh2D im;
         public List<MeshEdge> it = new List<MeshEdge>();
-        public List<BV> iu = new List<BV>();
+        public List<MeshNode> iu = new List<MeshNode>();
         public List<MeshElement> iv = new List<MeshElement>();
         public double iz = 10.0 * Mesh2D.mc_tol_node;
         internal double Size;
@@ -115,7 +115,7 @@ namespace A
                 }
             }
 
-            BV[] nodes = new BV[points.Count];
+            MeshNode[] nodes = new MeshNode[points.Count];
             foreach (int[] t in Delaunay(points))
             {
                 Vector2 a = points[t[0]], b = points[t[1]], c = points[t[2]];
@@ -125,7 +125,7 @@ namespace A
                     continue;
                 }
                 int[] order = area > 0 ? t : new[] { t[0], t[2], t[1] };
-                BV[] corner = new BV[3];
+                MeshNode[] corner = new MeshNode[3];
                 for (int k = 0; k < 3; k++)
                 {
                     int idx = order[k];
@@ -134,15 +134,15 @@ namespace A
                         nodes[idx] = L(points[idx]);
                         if (onRing[idx])
                         {
-                            nodes[idx].ih = this;
+                            nodes[idx].Zone = this;
                         }
                     }
                     corner[k] = nodes[idx];
                 }
                 MeshElement element = new MeshElement(this,
-                    new MeshEdge(corner[0], corner[1], corner[0].apm(corner[1])),
-                    new MeshEdge(corner[1], corner[2], corner[1].apm(corner[2])),
-                    new MeshEdge(corner[2], corner[0], corner[2].apm(corner[0])));
+                    new MeshEdge(corner[0], corner[1], corner[0].DistanceTo(corner[1])),
+                    new MeshEdge(corner[1], corner[2], corner[1].DistanceTo(corner[2])),
+                    new MeshEdge(corner[2], corner[0], corner[2].DistanceTo(corner[0])));
                 element.Area = Math.Abs(area);
                 iv.Add(element);
                 elements.Add(element);
@@ -151,9 +151,9 @@ namespace A
         }
 
         /// <summary>The node of the mesh at point (a new one where there is none), a node of this zone.</summary>
-        public BV L(Vector2 point)
+        public MeshNode L(Vector2 point)
         {
-            BV node = new BV(point.x, point.y);
+            MeshNode node = new MeshNode(point.x, point.y);
             if (im != null)
             {
                 node = im.H(node);
@@ -196,7 +196,7 @@ namespace A
         {
             it.Clear();
             iu.Clear();
-            Dictionary<Tuple<BV, BV>, MeshEdge> byNodes = new Dictionary<Tuple<BV, BV>, MeshEdge>();
+            Dictionary<Tuple<MeshNode, MeshNode>, MeshEdge> byNodes = new Dictionary<Tuple<MeshNode, MeshNode>, MeshEdge>();
             foreach (MeshElement element in iv)
             {
                 foreach (MeshEdge edge in element.Edges)
@@ -287,9 +287,9 @@ namespace A
         /// </summary>
         public void M(int passes, double tolerance)
         {
-            Dictionary<BV, List<MeshElement>> around = new Dictionary<BV, List<MeshElement>>();
-            Dictionary<BV, List<BV>> neighbours = new Dictionary<BV, List<BV>>();
-            HashSet<BV> border = new HashSet<BV>();
+            Dictionary<MeshNode, List<MeshElement>> around = new Dictionary<MeshNode, List<MeshElement>>();
+            Dictionary<MeshNode, List<MeshNode>> neighbours = new Dictionary<MeshNode, List<MeshNode>>();
+            HashSet<MeshNode> border = new HashSet<MeshNode>();
             T();
             foreach (MeshEdge edge in it)
             {
@@ -303,7 +303,7 @@ namespace A
                     if (!around.ContainsKey(edge.Start))
                     {
                         around[edge.Start] = new List<MeshElement>();
-                        neighbours[edge.Start] = new List<BV>();
+                        neighbours[edge.Start] = new List<MeshNode>();
                     }
                     around[edge.Start].Add(element);
                     if (!neighbours[edge.Start].Contains(edge.End))
@@ -315,34 +315,34 @@ namespace A
             for (int pass = 0; pass < passes; pass++)
             {
                 double moved = 0.0;
-                foreach (KeyValuePair<BV, List<BV>> pair in neighbours)
+                foreach (KeyValuePair<MeshNode, List<MeshNode>> pair in neighbours)
                 {
-                    BV node = pair.Key;
-                    if (node.ih != null || node.ii || border.Contains(node))
+                    MeshNode node = pair.Key;
+                    if (node.Zone != null || node.IsFixed || border.Contains(node))
                     {
                         continue;
                     }
                     double x = 0.0, y = 0.0;
-                    foreach (BV n in pair.Value)
+                    foreach (MeshNode n in pair.Value)
                     {
-                        x += n.M;
-                        y += n.P;
+                        x += n.X;
+                        y += n.Y;
                     }
                     x /= pair.Value.Count;
                     y /= pair.Value.Count;
-                    double oldX = node.M, oldY = node.P;
-                    node.M = x;
-                    node.P = y;
+                    double oldX = node.X, oldY = node.Y;
+                    node.X = x;
+                    node.Y = y;
                     foreach (MeshElement element in around[node])
                     {
                         if (element.GetSignedArea() < Mesh2D.mc_eps_lin)
                         {
-                            node.M = oldX;
-                            node.P = oldY;
+                            node.X = oldX;
+                            node.Y = oldY;
                             break;
                         }
                     }
-                    moved = Math.Max(moved, Math.Sqrt((node.M - oldX) * (node.M - oldX) + (node.P - oldY) * (node.P - oldY)));
+                    moved = Math.Max(moved, Math.Sqrt((node.X - oldX) * (node.X - oldX) + (node.Y - oldY) * (node.Y - oldY)));
                 }
                 if (moved < tolerance * Math.Max(Size, Mesh2D.mc_min_eele))
                 {

@@ -44,9 +44,9 @@ namespace A
 
     internal class MeshEdge
     {
-        public BV Start;
+        public MeshNode Start;
 
-        public BV End;
+        public MeshNode End;
 
         public MeshElement Element = null;
 
@@ -61,19 +61,19 @@ namespace A
         /// <summary>
         /// Registers the edge with both nodes on construction.
         /// </summary>
-        public MeshEdge(BV start, BV end, double length)
+        public MeshEdge(MeshNode start, MeshNode end, double length)
         {
             Start = start;
             End = end;
             Length = length;
-            Start.L(this);
-            End.L(this);
+            Start.AddEdge(this);
+            End.AddEdge(this);
         }
 
         public void Transform(Matrix4 matrix)
 		{
-			this.Start.L(matrix);
-			this.End.L(matrix);
+			this.Start.Transform(matrix);
+			this.End.Transform(matrix);
 			double dx = this.End[1] - this.Start[1];
 			double dy = this.End[2] - this.Start[2];
 			this.Length = Math.Sqrt(dx * dx + dy * dy);
@@ -81,12 +81,12 @@ namespace A
 
 		public bool IsReverseOf(MeshEdge edge)
 		{
-			return this.Start.apn(edge.End) && this.End.apn(edge.Start);
+			return this.Start.IsSameAs(edge.End) && this.End.IsSameAs(edge.Start);
 		}
 
 		public bool IsReverseOf(MeshEdge edge, double tolerance)
 		{
-			return this.Start.L(edge.End, tolerance) && this.End.L(edge.Start, tolerance);
+			return this.Start.IsNear(edge.End, tolerance) && this.End.IsNear(edge.Start, tolerance);
 		}
 
 		/// <summary>
@@ -110,10 +110,10 @@ namespace A
 				}
 				else
 				{
-					Vector2 start = this.Start.L();
-					Vector2 end = this.End.L();
-					Vector2 otherStart = edge.Start.L();
-					Vector2 otherEnd = edge.End.L();
+					Vector2 start = this.Start.ToVector2();
+					Vector2 end = this.End.ToVector2();
+					Vector2 otherStart = edge.Start.ToVector2();
+					Vector2 otherEnd = edge.End.ToVector2();
 					result = Vector2.OverlapingTwoLines(start, end, otherStart, otherEnd, 1E-05, -0.0001);
 				}
 			}
@@ -122,10 +122,10 @@ namespace A
 
 		public bool Overlaps(MeshEdge edge)
 		{
-			Vector2 start = this.Start.L();
-			Vector2 end = this.End.L();
-			Vector2 otherStart = edge.Start.L();
-			Vector2 otherEnd = edge.End.L();
+			Vector2 start = this.Start.ToVector2();
+			Vector2 end = this.End.ToVector2();
+			Vector2 otherStart = edge.Start.ToVector2();
+			Vector2 otherEnd = edge.End.ToVector2();
 			bool result;
 			if (Vector2.OverlapingTwoLines(start, end, otherStart, otherEnd, 1E-05, -0.0001))
 			{
@@ -149,7 +149,7 @@ namespace A
 		/// Returns the projection parameter, 0 at the start and 1 at the end. A degenerate edge
 		/// returns 1E+30, which sorts last.
 		/// </summary>
-		public double GetParameter(BV node)
+		public double GetParameter(MeshNode node)
 		{
 			Vector2 vector = this.GetVector();
 			double lengthSquared = vector.DotProduct(vector);
@@ -187,7 +187,7 @@ namespace A
 		/// Positive on one side of the edge; for a near-zero edge the unsigned distance to the
 		/// start is returned.
 		/// </summary>
-		public double GetSignedDistance(BV node)
+		public double GetSignedDistance(MeshNode node)
 		{
 			double dx = this.End[1] - this.Start[1];
 			double dy = this.End[2] - this.Start[2];
@@ -209,7 +209,7 @@ namespace A
 		/// Perpendicular distance only when the foot falls within the segment; otherwise 0, as it
 		/// also is for an edge without nodes.
 		/// </summary>
-		public double GetDistance(BV node)
+		public double GetDistance(MeshNode node)
 		{
 			double result;
 			if (this.Start == null || this.End == null)
@@ -218,9 +218,9 @@ namespace A
 			}
 			else
 			{
-				Vector2 pointPos = node.L();
-				Vector2 pointPos2 = this.Start.L();
-				Vector2 pointPos3 = this.End.L();
+				Vector2 pointPos = node.ToVector2();
+				Vector2 pointPos2 = this.Start.ToVector2();
+				Vector2 pointPos3 = this.End.ToVector2();
 				double parameter = 0.0;
 				Vector2 foot = Vector2.SounderPoint(pointPos, pointPos2, pointPos3, ref parameter);
 				if (parameter > -1E-08 && parameter < 1.00000001)
@@ -252,7 +252,7 @@ namespace A
 		{
 			try
 			{
-				this.Length = this.Start.apm(this.End);
+				this.Length = this.Start.DistanceTo(this.End);
 			}
 			catch
 			{
@@ -346,7 +346,7 @@ namespace A
 		{
 			farthest = null;
 			double max = 0.0;
-			BV node;
+			MeshNode node;
 			if (end == 1)
 			{
 				node = edge.Start;
@@ -470,7 +470,7 @@ namespace A
 			for (int i = 0; i < array.Length; i++)
 			{
 				MeshEdge edge = array[i];
-				edge.Length = edge.Start.apm(edge.End);
+				edge.Length = edge.Start.DistanceTo(edge.End);
 			}
 		}
 
@@ -488,10 +488,10 @@ namespace A
 			}
 			else
 			{
-				double sum = (this.Edges[count - 1].Start.M - this.Edges[0].Start.M) * (this.Edges[count - 1].Start.P + this.Edges[0].Start.P);
+				double sum = (this.Edges[count - 1].Start.X - this.Edges[0].Start.X) * (this.Edges[count - 1].Start.Y + this.Edges[0].Start.Y);
 				for (int i = 0; i < count - 1; i++)
 				{
-					sum += (this.Edges[i].Start.M - this.Edges[i + 1].Start.M) * (this.Edges[i].Start.P + this.Edges[i + 1].Start.P);
+					sum += (this.Edges[i].Start.X - this.Edges[i + 1].Start.X) * (this.Edges[i].Start.Y + this.Edges[i + 1].Start.Y);
 				}
 				result = 0.5 * sum;
 			}
@@ -596,12 +596,12 @@ namespace A
 					this.SplitQuad(edge, cutEdges, polygons);
 				}
 			}
-			// Corner nodes are reused by FindNode so that new edges share the existing BV objects
+			// Corner nodes are reused by FindNode so that new edges share the existing MeshNode objects
 			// instead of duplicating them.
-			BV node0 = this.Edges[0].Start;
-			BV node1 = this.Edges[1].Start;
-			BV node2 = this.Edges[2].Start;
-			BV node3 = null;
+			MeshNode node0 = this.Edges[0].Start;
+			MeshNode node1 = this.Edges[1].Start;
+			MeshNode node2 = this.Edges[2].Start;
+			MeshNode node3 = null;
 			if (this.Edges.Length > 3)
 			{
 				node3 = this.Edges[3].Start;
@@ -641,12 +641,12 @@ namespace A
 					{
 						int next = (i + 1) % count;
 						int afterNext = (i + 2) % count;
-						double dx1 = this.Edges[i].End.M - this.Edges[i].Start.M;
-						double dy1 = this.Edges[i].End.P - this.Edges[i].Start.P;
-						double dx2 = this.Edges[next].End.M - this.Edges[next].Start.M;
-						double dy2 = this.Edges[next].End.P - this.Edges[next].Start.P;
-						double dx3 = this.Edges[afterNext].End.M - this.Edges[afterNext].Start.M;
-						double dy3 = this.Edges[afterNext].End.P - this.Edges[afterNext].Start.P;
+						double dx1 = this.Edges[i].End.X - this.Edges[i].Start.X;
+						double dy1 = this.Edges[i].End.Y - this.Edges[i].Start.Y;
+						double dx2 = this.Edges[next].End.X - this.Edges[next].Start.X;
+						double dy2 = this.Edges[next].End.Y - this.Edges[next].Start.Y;
+						double dx3 = this.Edges[afterNext].End.X - this.Edges[afterNext].Start.X;
+						double dy3 = this.Edges[afterNext].End.Y - this.Edges[afterNext].Start.Y;
 						double cross1 = dx1 * dy2 - dy1 * dx2;
 						double cross2 = dx2 * dy3 - dy2 * dx3;
 						if (cross1 < -1E-08 && cross2 > 1E-08)
@@ -830,21 +830,21 @@ namespace A
 				MeshEdge edge0 = this.Edges[index];
 				MeshEdge edge1 = this.Edges[(index + 1) % 3];
 				MeshEdge edge2 = this.Edges[(index + 2) % 3];
-				BV node0 = edge0.Start;
-				BV node1 = edge1.Start;
-				BV node2 = edge2.Start;
-				BV middle = this.CreateNode(0.5 * (node0.M + node1.M), 0.5 * (node0.P + node1.P));
+				MeshNode node0 = edge0.Start;
+				MeshNode node1 = edge1.Start;
+				MeshNode node2 = edge2.Start;
+				MeshNode middle = this.CreateNode(0.5 * (node0.X + node1.X), 0.5 * (node0.Y + node1.Y));
 				// The edge array is replaced, not edited, so old edges stay referenced only by
 				// former twins and by the collected list in Refine.
 				this.Edges = new MeshEdge[3];
 				this[0] = new MeshEdge(node0, middle, 0.5 * edge.Length);
-				this[1] = new MeshEdge(middle, node2, middle.apm(node2));
-				this[2] = new MeshEdge(node2, node0, node2.apm(node0));
+				this[1] = new MeshEdge(middle, node2, middle.DistanceTo(node2));
+				this[2] = new MeshEdge(node2, node0, node2.DistanceTo(node0));
 				// Level is raised before it is copied, so both halves end up at the same depth.
 				this.Level++;
 				MeshEdge newEdge0 = new MeshEdge(middle, node1, 0.5 * edge.Length);
-				MeshEdge newEdge1 = new MeshEdge(node1, node2, node1.apm(node2));
-				MeshEdge newEdge2 = new MeshEdge(node2, middle, node2.apm(middle));
+				MeshEdge newEdge1 = new MeshEdge(node1, node2, node1.DistanceTo(node2));
+				MeshEdge newEdge2 = new MeshEdge(node2, middle, node2.DistanceTo(middle));
 				MeshElement element = new MeshElement(this.Owner, newEdge0, newEdge1, newEdge2);
 				element.Marked = this.Marked;
 				element.SetIndex(this.IndexU, this.IndexV, true);
@@ -863,25 +863,25 @@ namespace A
 
 		/// <summary>
 		/// New nodes go through the owning mesh's im when there is one, so they can be shared or
-		/// registered there; otherwise a standalone BV is created.
+		/// registered there; otherwise a standalone MeshNode is created.
 		/// </summary>
-		private BV CreateNode(double x, double y)
+		private MeshNode CreateNode(double x, double y)
 		{
 			MV mesh = this.Owner as MV;
-			BV result;
+			MeshNode result;
 			if (mesh == null)
 			{
-				result = new BV(x, y);
+				result = new MeshNode(x, y);
 			}
 			else
 			{
 				if (mesh.im == null)
 				{
-					result = new BV(x, y);
+					result = new MeshNode(x, y);
 				}
 				else
 				{
-					result = mesh.im.H(new BV(x, y));
+					result = mesh.im.H(new MeshNode(x, y));
 				}
 			}
 			return result;
@@ -901,28 +901,28 @@ namespace A
 				MeshEdge edge1 = this.Edges[(index + 1) % 4];
 				MeshEdge edge2 = this.Edges[(index + 2) % 4];
 				MeshEdge edge3 = this.Edges[(index + 3) % 4];
-				BV node0 = edge0.Start;
-				BV node1 = edge1.Start;
-				BV node2 = edge2.Start;
-				BV node3 = edge3.Start;
-				BV middle = this.CreateNode(0.5 * (node0.M + node1.M), 0.5 * (node0.P + node1.P));
+				MeshNode node0 = edge0.Start;
+				MeshNode node1 = edge1.Start;
+				MeshNode node2 = edge2.Start;
+				MeshNode node3 = edge3.Start;
+				MeshNode middle = this.CreateNode(0.5 * (node0.X + node1.X), 0.5 * (node0.Y + node1.Y));
 				this.Edges = new MeshEdge[3];
 				this[0] = new MeshEdge(node0, middle, 0.5 * edge.Length);
-				this[1] = new MeshEdge(middle, node3, middle.apm(node3));
-				this[2] = new MeshEdge(node3, node0, node3.apm(node0));
+				this[1] = new MeshEdge(middle, node3, middle.DistanceTo(node3));
+				this[2] = new MeshEdge(node3, node0, node3.DistanceTo(node0));
 				this.Level++;
 				MeshEdge newEdge0 = new MeshEdge(middle, node1, 0.5 * edge.Length);
-				MeshEdge newEdge1 = new MeshEdge(node1, node2, node1.apm(node2));
-				MeshEdge newEdge2 = new MeshEdge(node2, middle, node2.apm(middle));
+				MeshEdge newEdge1 = new MeshEdge(node1, node2, node1.DistanceTo(node2));
+				MeshEdge newEdge2 = new MeshEdge(node2, middle, node2.DistanceTo(middle));
 				MeshElement first = new MeshElement(this.Owner, newEdge0, newEdge1, newEdge2);
 				first.Marked = this.Marked;
 				first.SetIndex(this.IndexU, this.IndexV, true);
 				first.Value = this.Value;
 				first.Level = this.Level;
 				created.Add(first);
-				newEdge0 = new MeshEdge(middle, node2, middle.apm(node2));
-				newEdge1 = new MeshEdge(node2, node3, node2.apm(node3));
-				newEdge2 = new MeshEdge(node3, middle, node3.apm(middle));
+				newEdge0 = new MeshEdge(middle, node2, middle.DistanceTo(node2));
+				newEdge1 = new MeshEdge(node2, node3, node2.DistanceTo(node3));
+				newEdge2 = new MeshEdge(node3, middle, node3.DistanceTo(middle));
 				MeshElement second = new MeshElement(this.Owner, newEdge0, newEdge1, newEdge2);
 				second.Marked = this.Marked;
 				second.SetIndex(this.IndexU, this.IndexV, true);
@@ -961,41 +961,41 @@ namespace A
 				MeshEdge firstReplacement = null;
 				MeshEdge lastReplacement = null;
 				Vector2 direction = edge.GetDirection();
-				Vector2 origin = edge.Start.L();
+				Vector2 origin = edge.Start.ToVector2();
 				int count = cutEdges.Count;
 				if (startOffset < -1E-08)
 				{
 					// Clamped to 0 so the leading check below does not also fire.
 					startOffset = 0.0;
 					Vector2 point = origin;
-					BV node = new BV(point.x, point.y);
-					BV first = new BV(cutEdges[0].Start[1], cutEdges[0].Start[2]);
-					firstReplacement = new MeshEdge(first, node, first.apm(node));
+					MeshNode node = new MeshNode(point.x, point.y);
+					MeshNode first = new MeshNode(cutEdges[0].Start[1], cutEdges[0].Start[2]);
+					firstReplacement = new MeshEdge(first, node, first.DistanceTo(node));
 				}
 				if (startOffset > tolerance)
 				{
 					Vector2 point = origin;
-					BV node = new BV(point.x, point.y);
-					BV first = new BV(cutEdges[0].End[1], cutEdges[0].End[2]);
-					leading = new MeshEdge(first, node, first.apm(node));
+					MeshNode node = new MeshNode(point.x, point.y);
+					MeshNode first = new MeshNode(cutEdges[0].End[1], cutEdges[0].End[2]);
+					leading = new MeshEdge(first, node, first.DistanceTo(node));
 				}
 				if (endOffset > edge.Length + 1E-08)
 				{
 					// Clamped to the edge length so the trailing check below does not also fire.
 					endOffset = edge.Length;
-					Vector2 lastPoint = cutEdges[count - 1].End.L();
+					Vector2 lastPoint = cutEdges[count - 1].End.ToVector2();
 					Vector2 edgePoint = origin + direction * endOffset;
-					BV lastNode = new BV(lastPoint.x, lastPoint.y);
-					BV edgeNode = new BV(edgePoint.x, edgePoint.y);
-					lastReplacement = new MeshEdge(edgeNode, lastNode, edgeNode.apm(lastNode));
+					MeshNode lastNode = new MeshNode(lastPoint.x, lastPoint.y);
+					MeshNode edgeNode = new MeshNode(edgePoint.x, edgePoint.y);
+					lastReplacement = new MeshEdge(edgeNode, lastNode, edgeNode.DistanceTo(lastNode));
 				}
 				if (endOffset < edge.Length - tolerance)
 				{
-					Vector2 lastPoint = cutEdges[count - 1].Start.L();
+					Vector2 lastPoint = cutEdges[count - 1].Start.ToVector2();
 					Vector2 edgePoint = origin + direction * edge.Length;
-					BV lastNode = new BV(lastPoint.x, lastPoint.y);
-					BV edgeNode = new BV(edgePoint.x, edgePoint.y);
-					trailing = new MeshEdge(edgeNode, lastNode, edgeNode.apm(lastNode));
+					MeshNode lastNode = new MeshNode(lastPoint.x, lastPoint.y);
+					MeshNode edgeNode = new MeshNode(edgePoint.x, edgePoint.y);
+					trailing = new MeshEdge(edgeNode, lastNode, edgeNode.DistanceTo(lastNode));
 				}
 				List<MeshEdge> list = new List<MeshEdge>();
 				if (leading != null)
@@ -1082,7 +1082,7 @@ namespace A
 							}
 							else
 							{
-								to = current.End.L();
+								to = current.End.ToVector2();
 							}
 							piece.Points.Add(from);
 							piece.Points.Add(to);
@@ -1097,7 +1097,7 @@ namespace A
 					}
 					else
 					{
-						from = current.End.L();
+						from = current.End.ToVector2();
 					}
 					if (currentStart > endOffset)
 					{
@@ -1105,7 +1105,7 @@ namespace A
 					}
 					else
 					{
-						to = current.Start.L();
+						to = current.Start.ToVector2();
 					}
 					piece.Points.Add(from);
 					piece.Points.Add(to);
@@ -1115,7 +1115,7 @@ namespace A
 					{
 						piece = new Poly2();
 						to = point2;
-						from = current.Start.L();
+						from = current.Start.ToVector2();
 						piece.Points.Add(from);
 						piece.Points.Add(to);
 						piece.Points.Add(centroid);
@@ -1182,7 +1182,7 @@ namespace A
 					}
 				}
 			}
-			Vector2 point = cutEdges[middle].End.L();
+			Vector2 point = cutEdges[middle].End.ToVector2();
 			List<Poly2> parts = this.SplitQuadAt(corner, point, poly);
 			List<Poly2> extra = new List<Poly2>();
 			if (middle > 1)
@@ -1239,35 +1239,35 @@ namespace A
 			}
 		}
 
-		private MeshEdge CreateEdge(BV node0, BV node1, BV node2, BV node3, Vector2 start, Vector2 end)
+		private MeshEdge CreateEdge(MeshNode node0, MeshNode node1, MeshNode node2, MeshNode node3, Vector2 start, Vector2 end)
 		{
-			BV startNode = this.FindNode(node0, node1, node2, node3, start);
-			BV endNode = this.FindNode(node0, node1, node2, node3, end);
-			return new MeshEdge(startNode, endNode, startNode.apm(endNode));
+			MeshNode startNode = this.FindNode(node0, node1, node2, node3, start);
+			MeshNode endNode = this.FindNode(node0, node1, node2, node3, end);
+			return new MeshEdge(startNode, endNode, startNode.DistanceTo(endNode));
 		}
 
-		private BV FindNode(BV node0, BV node1, BV node2, BV node3, Vector2 point)
+		private MeshNode FindNode(MeshNode node0, MeshNode node1, MeshNode node2, MeshNode node3, Vector2 point)
 		{
-			BV result;
-			if (node0.app(point))
+			MeshNode result;
+			if (node0.IsAt(point))
 			{
 				result = node0;
 			}
 			else
 			{
-				if (node1.app(point))
+				if (node1.IsAt(point))
 				{
 					result = node1;
 				}
 				else
 				{
-					if (node2.app(point))
+					if (node2.IsAt(point))
 					{
 						result = node2;
 					}
 					else
 					{
-						if (node3 != null && node3.app(point))
+						if (node3 != null && node3.IsAt(point))
 						{
 							result = node3;
 						}

@@ -185,7 +185,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         }
 
         /// <summary>The mesh's node at the place of node (node itself, numbered, where there is none).</summary>
-        internal BV H(BV node)
+        internal MeshNode H(MeshNode node)
         {
             return GetOrAddNode(node);
         }
@@ -205,9 +205,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             HeatConduction2D heat = new HeatConduction2D(StiffnessMatrixBase.SolverType.solv_default);
             heat.ExternStep001_Init(Knoten.Count, triangles, Modules.Count, borderNodes.Count);
             heat.ExternStep001_InitBoundaryTable();
-            foreach (BV node in Knoten)
+            foreach (MeshNode node in Knoten)
             {
-                heat.ExternStep002_SetNodeCoord(node.ik + 1, node.M, node.P);
+                heat.ExternStep002_SetNodeCoord(node.Index + 1, node.X, node.Y);
             }
             int index = 1;
             for (int i = 0; i < Modules.Count; i++)

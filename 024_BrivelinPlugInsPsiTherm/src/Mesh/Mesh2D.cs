@@ -75,7 +75,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Liste der eigentlichen Knoten
         /// </summary>
-        public List<BV> Knoten = new List<BV>();
+        public List<MeshNode> Knoten = new List<MeshNode>();
         /// <summary>
         /// Liste der Randbedingungen
         /// </summary>
@@ -509,7 +509,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     // Progress is reported every tenth element. Math.Max(1, …) keeps the modulo
                     // divisor nonzero when there are fewer than 10 elements.
                     int iPart = Math.Max(1, Elements.Count / 10);
-                    List<BV> l = new List<BV>();
+                    List<MeshNode> l = new List<MeshNode>();
                     foreach (MeshElement fitem2 in Elements)
                     {
                         if (isModule)
@@ -524,12 +524,12 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                         {
                             if (!l.Contains(r.Start))
                             {
-                                r.Start.L(zoom);
+                                r.Start.Transform(zoom);
                                 l.Add(r.Start);
                             }
                             if (!l.Contains(r.End))
                             {
-                                r.End.L(zoom);
+                                r.End.Transform(zoom);
                                 l.Add(r.End);
                             }
                         }
@@ -745,7 +745,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             return result;
         }
 
-        private static void RefixNode(MeshEdge edge, BV node)
+        private static void RefixNode(MeshEdge edge, MeshNode node)
         {
             edge.UpdateLength();
             foreach (MeshEdge x in node.Edges)
@@ -754,10 +754,10 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             }
         }
 
-        private static void MergeNodes(MeshEdge sourceEdge, BV source, MeshEdge targetEdge, BV target)
+        private static void MergeNodes(MeshEdge sourceEdge, MeshNode source, MeshEdge targetEdge, MeshNode target)
         {
-            new BV(target.M, target.P);
-            target.apo(source);
+            new MeshNode(target.X, target.Y);
+            target.MoveTo(source);
             RefixNode(targetEdge, target);
         }
 
@@ -795,7 +795,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                         {
                             if (otherEdge.Length < mc_eps_lin) continue;
 
-                            dist = edge.Start.apm(otherEdge.End);
+                            dist = edge.Start.DistanceTo(otherEdge.End);
                             if (dist > mc_eps_lin && dist < maxDist)
                             {
                                 Vector2 otherDir = otherEdge.GetVector() / otherEdge.Length;
@@ -809,8 +809,8 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                     // is only moved when its module's H check fails.
                                     if (otherEdge.Length < edge.Length + mc_eps_lin)
                                     {
-                                        Vector2 vOther = otherEdge.End.L();
-                                        Vector2 vOwn = edge.Start.L();
+                                        Vector2 vOther = otherEdge.End.ToVector2();
+                                        Vector2 vOwn = edge.Start.ToVector2();
                                         if (module.apv(vOther) && other.apv(vOwn))
                                         {
                                             if (!other.H(vOther))
@@ -825,8 +825,8 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                     }
                                     else
                                     {
-                                        Vector2 vOwn = edge.Start.L();
-                                        Vector2 vOther = otherEdge.End.L();
+                                        Vector2 vOwn = edge.Start.ToVector2();
+                                        Vector2 vOther = otherEdge.End.ToVector2();
                                         if (other.apv(vOwn) && module.apv(vOther))
                                         {
                                             if (!module.H(vOwn))
@@ -910,7 +910,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                         {
                             if (otherEdge.Length < mc_eps_lin) continue;
 
-                            dist = edge.Start.apm(otherEdge.End);
+                            dist = edge.Start.DistanceTo(otherEdge.End);
                             if (dist > mc_eps_lin && dist < maxDist)
                             {
                                 Vector2 otherDir = otherEdge.GetVector() / otherEdge.Length;
@@ -918,12 +918,12 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                 {
                                     if (otherEdge.Length < edge.Length + mc_eps_lin)
                                     {
-                                        Vector2 vOther = otherEdge.End.L();
-                                        if (module.apv(vOther) && other.apv(edge.Start.L()))
+                                        Vector2 vOther = otherEdge.End.ToVector2();
+                                        if (module.apv(vOther) && other.apv(edge.Start.ToVector2()))
                                         {
                                             if (!other.P(vOther))
                                             {
-                                                otherEdge.End.apo(edge.Start);
+                                                otherEdge.End.MoveTo(edge.Start);
                                                 otherEdge.UpdateLength();
                                                 foreach (MeshEdge x in otherEdge.End.Edges)
                                                 {
@@ -932,7 +932,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                             }
                                             else
                                             {
-                                                edge.Start.apo(otherEdge.End);
+                                                edge.Start.MoveTo(otherEdge.End);
                                                 edge.UpdateLength();
                                                 foreach (MeshEdge x in edge.Start.Edges)
                                                 {
@@ -943,12 +943,12 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                     }
                                     else
                                     {
-                                        Vector2 vOwn = edge.Start.L();
-                                        if (other.apv(vOwn) && module.apv(otherEdge.End.L()))
+                                        Vector2 vOwn = edge.Start.ToVector2();
+                                        if (other.apv(vOwn) && module.apv(otherEdge.End.ToVector2()))
                                         {
                                             if (!module.P(vOwn))
                                             {
-                                                edge.Start.apo(otherEdge.End);
+                                                edge.Start.MoveTo(otherEdge.End);
                                                 edge.UpdateLength();
                                                 foreach (MeshEdge x in edge.Start.Edges)
                                                 {
@@ -957,7 +957,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                             }
                                             else
                                             {
-                                                otherEdge.End.apo(edge.Start);
+                                                otherEdge.End.MoveTo(edge.Start);
                                                 otherEdge.UpdateLength();
                                                 foreach (MeshEdge x in otherEdge.Start.Edges)
                                                 {
@@ -1035,7 +1035,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                         {
                             if (otherEdge.Length < mc_eps_lin) continue;
 
-                            dist = edge.Start.apm(otherEdge.End);
+                            dist = edge.Start.DistanceTo(otherEdge.End);
                             if (dist > mc_eps_lin && dist < maxDist)
                             {
                                 Vector2 otherDir = otherEdge.GetVector() / otherEdge.Length;
@@ -1043,12 +1043,12 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                 {
                                     if (otherEdge.Length < edge.Length + mc_eps_lin)
                                     {
-                                        Vector2 vOther = otherEdge.End.L();
-                                        if (module.apv(vOther) && other.apv(edge.Start.L()))
+                                        Vector2 vOther = otherEdge.End.ToVector2();
+                                        if (module.apv(vOther) && other.apv(edge.Start.ToVector2()))
                                         {
                                             if (!other.T(vOther))
                                             {
-                                                otherEdge.End.apo(edge.Start);
+                                                otherEdge.End.MoveTo(edge.Start);
                                                 otherEdge.UpdateLength();
                                                 foreach (MeshEdge x in otherEdge.End.Edges)
                                                 {
@@ -1057,7 +1057,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                             }
                                             else
                                             {
-                                                edge.Start.apo(otherEdge.End);
+                                                edge.Start.MoveTo(otherEdge.End);
                                                 edge.UpdateLength();
                                                 foreach (MeshEdge x in edge.Start.Edges)
                                                 {
@@ -1068,12 +1068,12 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                     }
                                     else
                                     {
-                                        Vector2 vOwn = edge.Start.L();
-                                        if (other.apv(vOwn) && module.apv(otherEdge.End.L()))
+                                        Vector2 vOwn = edge.Start.ToVector2();
+                                        if (other.apv(vOwn) && module.apv(otherEdge.End.ToVector2()))
                                         {
                                             if (!module.T(vOwn))
                                             {
-                                                edge.Start.apo(otherEdge.End);
+                                                edge.Start.MoveTo(otherEdge.End);
                                                 edge.UpdateLength();
                                                 foreach (MeshEdge x in edge.Start.Edges)
                                                 {
@@ -1082,7 +1082,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                             }
                                             else
                                             {
-                                                otherEdge.End.apo(edge.Start);
+                                                otherEdge.End.MoveTo(edge.Start);
                                                 otherEdge.UpdateLength();
                                                 foreach (MeshEdge x in otherEdge.Start.Edges)
                                                 {
@@ -1161,7 +1161,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                             // edges of 0.4 and 0.2 allow snapping up to 0.05.
                             double maxDist = Math.Min(edge.Length / 4.0, otherEdge.Length / 4.0);
 
-                            dist = edge.Start.apm(otherEdge.End);
+                            dist = edge.Start.DistanceTo(otherEdge.End);
                             if (dist > mc_eps_lin && dist < maxDist)
                             {
                                 Vector2 otherDir = otherEdge.GetVector() / otherEdge.Length;
@@ -1169,11 +1169,11 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                 // not shorter than the neighbour's edge, within 1e-8.
                                 if (Math.Abs(dir.DotProduct(otherDir) + 1.0) < 0.000001 && edge.Length > otherEdge.Length - mc_eps_lin)
                                 {
-                                    Vector2 vOwn = edge.Start.L();
-                                    Vector2 vOther = otherEdge.End.L();
+                                    Vector2 vOwn = edge.Start.ToVector2();
+                                    Vector2 vOther = otherEdge.End.ToVector2();
                                     if (module.apv(vOwn) && other.apv(vOther) && !module.T(vOwn))
                                     {
-                                        edge.Start.apo(otherEdge.End);
+                                        edge.Start.MoveTo(otherEdge.End);
                                         edge.UpdateLength();
                                         foreach (MeshEdge x in edge.Start.Edges)
                                         {
@@ -1184,9 +1184,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                         // ring stays closed.
                                         foreach (MeshEdge second in module.it)
                                         {
-                                            if (!ReferenceEquals(edge, second) && second.End.L(vOwn, 0.00001))
+                                            if (!ReferenceEquals(edge, second) && second.End.IsNear(vOwn, 0.00001))
                                             {
-                                                second.End.apo(otherEdge.End);
+                                                second.End.MoveTo(otherEdge.End);
                                                 second.UpdateLength();
                                                 foreach (MeshEdge x in second.End.Edges)
                                                 {
@@ -1200,19 +1200,19 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
 
                             // The same test is done for the other end pair: this edge's gu against
                             // the neighbour's gt.
-                            dist = edge.End.apm(otherEdge.Start);
+                            dist = edge.End.DistanceTo(otherEdge.Start);
                             if (dist > mc_eps_lin && dist < maxDist)
                             {
                                 Vector2 otherDir = otherEdge.GetVector() / otherEdge.Length;
                                 if (Math.Abs(dir.DotProduct(otherDir) + 1.0) < 0.000001 && edge.Length > otherEdge.Length - mc_eps_lin)
                                 {
-                                    Vector2 vOwn = edge.End.L();
-                                    Vector2 vOther = otherEdge.Start.L();
+                                    Vector2 vOwn = edge.End.ToVector2();
+                                    Vector2 vOther = otherEdge.Start.ToVector2();
                                     if (module.apv(vOwn) && other.apv(vOther))
                                     {
                                         if (!module.T(vOwn))
                                         {
-                                            edge.End.apo(otherEdge.Start);
+                                            edge.End.MoveTo(otherEdge.Start);
                                             edge.UpdateLength();
                                             foreach (MeshEdge x in edge.End.Edges)
                                             {
@@ -1220,9 +1220,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                             }
                                             foreach (MeshEdge second in module.it)
                                             {
-                                                if (!ReferenceEquals(edge, second) && second.Start.L(vOwn, 0.005))
+                                                if (!ReferenceEquals(edge, second) && second.Start.IsNear(vOwn, 0.005))
                                                 {
-                                                    second.Start.apo(otherEdge.Start);
+                                                    second.Start.MoveTo(otherEdge.Start);
                                                     second.UpdateLength();
                                                     foreach (MeshEdge x in second.End.Edges)
                                                     {
@@ -1731,7 +1731,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     // All links are cleared and the lengths recomputed first, because nodes may
                     // have moved since the last link.
                     vpl.Twin = null;
-                    vpl.Length = vpl.End.apm( vpl.Start );
+                    vpl.Length = vpl.End.DistanceTo( vpl.Start );
                     nodes.Add(vpl);
                 }
             }
@@ -1827,18 +1827,18 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Liefert den vorhandenen gleichen Knoten oder nimmt den Knoten neu auf
         /// </summary>
-        public BV GetOrAddNode(BV node)
+        public MeshNode GetOrAddNode(MeshNode node)
         {
-            foreach (BV k in Knoten)
+            foreach (MeshNode k in Knoten)
             {
-                if (k.apn(node))
+                if (k.IsSameAs(node))
                 {
                     return k;
                 }
             }
-            // ik is the node's position in Knoten. The solver receives ik + 1, so node numbers are
+            // Index is the node's position in Knoten. The solver receives Index + 1, so node numbers are
             // 1-based there.
-            node.ik = Knoten.Count;
+            node.Index = Knoten.Count;
             // A newly added node starts with an empty L list. Edges are registered again later.
             if (node.Edges != null)
             {
@@ -1851,11 +1851,11 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Liefert den vorhandenen gleichen Knoten (zuerst im Modul des Elements) oder nimmt den Knoten neu auf
         /// </summary>
-        public BV GetOrAddNode(MeshElement element, BV node)
+        public MeshNode GetOrAddNode(MeshElement element, MeshNode node)
         {
-            // Nodes with ih set, or ii true, are always searched globally and never in the module
+            // Nodes with Zone set, or IsFixed true, are always searched globally and never in the module
             // cache.
-            if (node.ih != null || node.ii)
+            if (node.Zone != null || node.IsFixed)
             {
                 return GetOrAddNode(node);
             }
@@ -1866,21 +1866,21 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             }
             // The module's own nodes are searched first; a hit there is cheaper than the full
             // global scan. New nodes are added to both lists.
-            foreach (BV k in module.iu)
+            foreach (MeshNode k in module.iu)
             {
-                if (k.apn(node))
+                if (k.IsSameAs(node))
                 {
                     return k;
                 }
             }
-            foreach (BV k in Knoten)
+            foreach (MeshNode k in Knoten)
             {
-                if (k.apn(node))
+                if (k.IsSameAs(node))
                 {
                     return k;
                 }
             }
-            node.ik = Knoten.Count;
+            node.Index = Knoten.Count;
             if (node.Edges != null)
             {
                 node.Edges.Clear();
@@ -1893,16 +1893,16 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Liefert den vorhandenen Knoten innerhalb der Toleranz oder nimmt den Knoten neu auf
         /// </summary>
-        public BV GetOrAddNode(BV node, double tolerance)
+        public MeshNode GetOrAddNode(MeshNode node, double tolerance)
         {
-            foreach (BV k in Knoten)
+            foreach (MeshNode k in Knoten)
             {
-                if (k.L(node, tolerance))
+                if (k.IsNear(node, tolerance))
                 {
                     return k;
                 }
             }
-            node.ik = Knoten.Count;
+            node.Index = Knoten.Count;
             if (node.Edges != null)
             {
                 node.Edges.Clear();
@@ -1942,8 +1942,8 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 {
                     tolerance = edge.Length * 0.5;
                 }
-                Vector2 p1 = edge.Start.L();
-                Vector2 p2 = edge.End.L();
+                Vector2 p1 = edge.Start.ToVector2();
+                Vector2 p2 = edge.End.ToVector2();
                 BoundaryLine found = FindBoundary(boundaries, p1, p2, tolerance);
                 if (found != null)
                 {
@@ -1964,7 +1964,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             {
                 foreach (MeshEdge edge in unassigned)
                 {
-                    heat.ExternStep004_SetBoundary(lineNo++, boundaryNo, edge.Start.ik + 1, edge.End.ik + 1, 2, 0.0, 0.0);
+                    heat.ExternStep004_SetBoundary(lineNo++, boundaryNo, edge.Start.Index + 1, edge.End.Index + 1, 2, 0.0, 0.0);
                 }
                 boundaryNo++;
             }
@@ -1997,7 +1997,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     boundary.BoundaryNumber = boundaryNo;
                     foreach (MeshEdge edge in boundary.MeshEdges)
                     {
-                        heat.ExternStep004_SetBoundary(lineNo++, boundaryNo, edge.Start.ik + 1, edge.End.ik + 1, boundary.Type, boundary.Value1, boundary.Value2);
+                        heat.ExternStep004_SetBoundary(lineNo++, boundaryNo, edge.Start.Index + 1, edge.End.Index + 1, boundary.Type, boundary.Value1, boundary.Value2);
                     }
                     if (element != null && lettering)
                     {
@@ -2167,7 +2167,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         {
             if (element.Edges.Length == 3)
             {
-                heat.ExternStep004_SetElement(index++, element.Edges[0].Start.ik + 1, element.Edges[1].Start.ik + 1, element.Edges[2].Start.ik + 1, material, flag);
+                heat.ExternStep004_SetElement(index++, element.Edges[0].Start.Index + 1, element.Edges[1].Start.Index + 1, element.Edges[2].Start.Index + 1, material, flag);
                 // hb records the solver index or indices of the triangles created from this
                 // element.
                 element.Tag = new SolverTriangles(index - 1);
@@ -2178,17 +2178,17 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 // The two diagonals are node 0 to node 2 and node 1 to node 3 (hd[0].End is node
                 // 1). The shorter one splits the quad, and ties within 1e-4 go to the 0–2
                 // diagonal.
-                double diagonal1 = element.Edges[0].Start.apm(element.Edges[2].Start);
-                double diagonal2 = element.Edges[0].End.apm(element.Edges[2].End);
+                double diagonal1 = element.Edges[0].Start.DistanceTo(element.Edges[2].Start);
+                double diagonal2 = element.Edges[0].End.DistanceTo(element.Edges[2].End);
                 if (diagonal1 < diagonal2 + 0.0001)
                 {
-                    heat.ExternStep004_SetElement(index++, element.Edges[0].Start.ik + 1, element.Edges[1].Start.ik + 1, element.Edges[2].Start.ik + 1, material, flag);
-                    heat.ExternStep004_SetElement(index++, element.Edges[2].Start.ik + 1, element.Edges[3].Start.ik + 1, element.Edges[0].Start.ik + 1, material, flag);
+                    heat.ExternStep004_SetElement(index++, element.Edges[0].Start.Index + 1, element.Edges[1].Start.Index + 1, element.Edges[2].Start.Index + 1, material, flag);
+                    heat.ExternStep004_SetElement(index++, element.Edges[2].Start.Index + 1, element.Edges[3].Start.Index + 1, element.Edges[0].Start.Index + 1, material, flag);
                     element.Tag = new SolverTriangles(index - 2, index - 1);
                     return;
                 }
-                heat.ExternStep004_SetElement(index++, element.Edges[0].Start.ik + 1, element.Edges[1].Start.ik + 1, element.Edges[3].Start.ik + 1, material, flag);
-                heat.ExternStep004_SetElement(index++, element.Edges[1].Start.ik + 1, element.Edges[2].Start.ik + 1, element.Edges[3].Start.ik + 1, material, flag);
+                heat.ExternStep004_SetElement(index++, element.Edges[0].Start.Index + 1, element.Edges[1].Start.Index + 1, element.Edges[3].Start.Index + 1, material, flag);
+                heat.ExternStep004_SetElement(index++, element.Edges[1].Start.Index + 1, element.Edges[2].Start.Index + 1, element.Edges[3].Start.Index + 1, material, flag);
                 element.Tag = new SolverTriangles(index - 2, index - 1);
                 return;
             }
