@@ -51,9 +51,9 @@ namespace A
         public override bool Mesh()
         {
             MaterialInfos.Clear();
-            foreach (MV zone in Modules)
+            foreach (MeshZone zone in Modules)
             {
-                MaterialInfos.Add(new MaterialInfoStore(zone.io, zone.ip));
+                MaterialInfos.Add(new MaterialInfoStore(zone.ZoneProperties, zone.Polygons));
             }
             return Generate();
         }

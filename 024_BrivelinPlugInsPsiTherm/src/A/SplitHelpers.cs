@@ -389,7 +389,7 @@ namespace A
 		{
 			if (indexU >= 0 && indexV >= 0)
 			{
-				MV mesh = this.Owner as MV;
+				MeshZone mesh = this.Owner as MeshZone;
 				if (mesh == null || (indexU < mesh.M(0) && indexV < mesh.M(1)))
 				{
 					this.IndexU = indexU;
@@ -406,14 +406,14 @@ namespace A
 		{
 			if (indexU >= 0 && indexV >= 0)
 			{
-				MV mesh = this.Owner as MV;
+				MeshZone mesh = this.Owner as MeshZone;
 				if (mesh == null || (indexU < mesh.M(0) && indexV < mesh.M(1)))
 				{
 					this.IndexU = indexU;
 					this.IndexV = indexV;
 					if (register)
 					{
-						MV ownerMesh = this.Owner as MV;
+						MeshZone ownerMesh = this.Owner as MeshZone;
 						if (ownerMesh != null)
 						{
 							ownerMesh.L(indexU, indexV);
@@ -569,7 +569,7 @@ namespace A
 
 		public int GetIndex()
 		{
-			return (this.Owner as MV).apu(this.IndexU, this.IndexV);
+			return (this.Owner as MeshZone).apu(this.IndexU, this.IndexV);
 		}
 
 		/// <summary>
@@ -862,12 +862,12 @@ namespace A
 		}
 
 		/// <summary>
-		/// New nodes go through the owning mesh's im when there is one, so they can be shared or
+		/// New nodes go through the owner's OwnerMesh when there is one, so they can be shared or
 		/// registered there; otherwise a standalone MeshNode is created.
 		/// </summary>
 		private MeshNode CreateNode(double x, double y)
 		{
-			MV mesh = this.Owner as MV;
+			MeshZone mesh = this.Owner as MeshZone;
 			MeshNode result;
 			if (mesh == null)
 			{
@@ -875,13 +875,13 @@ namespace A
 			}
 			else
 			{
-				if (mesh.im == null)
+				if (mesh.OwnerMesh == null)
 				{
 					result = new MeshNode(x, y);
 				}
 				else
 				{
-					result = mesh.im.H(new MeshNode(x, y));
+					result = mesh.OwnerMesh.H(new MeshNode(x, y));
 				}
 			}
 			return result;
@@ -1273,7 +1273,7 @@ namespace A
 						}
 						else
 						{
-							result = (this.Owner as MV).L(point);
+							result = (this.Owner as MeshZone).L(point);
 						}
 					}
 				}

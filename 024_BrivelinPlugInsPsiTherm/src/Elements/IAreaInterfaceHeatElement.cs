@@ -10,6 +10,6 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
     {
         IAreaInterfaceHeatElement Ext_OtherInterface { get; }
 
-        MV Area { get; }
+        MeshZone Area { get; }
     }
 }

@@ -71,11 +71,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements {
 
             // Check for heat sources
             bool hasHeatSource = false;
-            using (List<MV>.Enumerator me = mesh2D.Modules.GetEnumerator())
+            using (List<MeshZone>.Enumerator me = mesh2D.Modules.GetEnumerator())
             {
                 while (me.MoveNext())
                 {
-                    if (me.Current.ir is Elements.SuperElements.HeatSourceElement)
+                    if (me.Current.Element is Elements.SuperElements.HeatSourceElement)
                     {
                         hasHeatSource = true;
 						break;

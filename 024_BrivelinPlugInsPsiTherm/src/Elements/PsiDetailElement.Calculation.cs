@@ -302,13 +302,13 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             }
         }
 
-        private static void EvaluateAreaHeatFlow(bool isHeatFlowConverged, ref double heatFlowPerMeter, List<MV> areas, DraraLio.HeatConduction2D femHeat)
+        private static void EvaluateAreaHeatFlow(bool isHeatFlowConverged, ref double heatFlowPerMeter, List<MeshZone> areas, DraraLio.HeatConduction2D femHeat)
         {
             if (isHeatFlowConverged == false)
             {
                 heatFlowPerMeter = femHeat.HeatFlowPerMeter;
 
-                foreach (MV area in areas)
+                foreach (MeshZone area in areas)
                 {
                     WindowArea windowArea = area.Material as WindowArea;
                     if (windowArea != null)
@@ -328,7 +328,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 double maxConvectionHeatFlow = -1e99;
 
                 // maximalen Konvektionswärmestrom suchen
-                foreach (MV area in areas)
+                foreach (MeshZone area in areas)
                 {
                     double convectionHeatFlow = 0.0;
                     WindowArea windowArea = area.Material as WindowArea;
@@ -346,7 +346,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 // ignored. For example, with a maximum of 50, differences up to 0.5 are dropped.
                 double diffLimit = maxConvectionHeatFlow / 100.0;
 
-                foreach (MV area in areas)
+                foreach (MeshZone area in areas)
                 {
                     double maxHeatFlow = 0.0;
                     foreach (IAreaInterfaceHeatElement interfaceElem in area.InterfaceHeatElements)
@@ -377,11 +377,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             BaseObjectCollList inElements = new BaseObjectCollList();
             Vector2 point2d = new Vector2(x, y);
 
-            foreach (MV area in this.mesh2D.Modules)
+            foreach (MeshZone area in this.mesh2D.Modules)
             {
                 bool isPointInside = false;
 
-                foreach (Poly2Ex poly2Ex in area.ip)
+                foreach (Poly2Ex poly2Ex in area.Polygons)
                 {
                     foreach (Poly2 element in poly2Ex.Contours)
                     {
@@ -417,7 +417,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                 }
                 if (isPointInside == true)
                 {
-                    inElements.Add(area.ir as BaseObject);
+                    inElements.Add(area.Element as BaseObject);
                 }
             }
 
@@ -451,14 +451,14 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
         {
             Vector2 point2d = new Vector2(x, y);
 
-            foreach (MV area in this.mesh2D.Modules)
+            foreach (MeshZone area in this.mesh2D.Modules)
             {
-                ISuperElement superElement = area.ir as ISuperElement;
+                ISuperElement superElement = area.Element as ISuperElement;
                 if (superElement != null)
                 {
                     if (superElement.SuperProps.IsWindow4108 == true)
                     {
-                        foreach (Poly2Ex poly2Ex in area.ip)
+                        foreach (Poly2Ex poly2Ex in area.Polygons)
                         {
                             foreach (Poly2 poly2 in poly2Ex.Contours)
                             {

@@ -367,7 +367,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                         SuperElementPoly supPolyElement = supElement as SuperElementPoly;
                         if (supPolyElement != null)
                         {
-                            MV femSuperEl = new MV(supPolyElement.SuperProps, supPolyElement.BoundPolys, supPolyElement, this.mesh2D);
+                            MeshZone femSuperEl = new MeshZone(supPolyElement.SuperProps, supPolyElement.BoundPolys, supPolyElement, this.mesh2D);
                             femInput.Modules.Add(femSuperEl);
                         }
                         #endregion
@@ -376,7 +376,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                         SuperElementRect supRectElement = supElement as SuperElementRect;
                         if (supRectElement != null)
                         {
-                            MV femSuperEl = new MV(supRectElement.SuperProps, supRectElement.BoundPolys, supRectElement, this.mesh2D);
+                            MeshZone femSuperEl = new MeshZone(supRectElement.SuperProps, supRectElement.BoundPolys, supRectElement, this.mesh2D);
                             femInput.Modules.Add(femSuperEl);
                         }
                         #endregion
@@ -395,7 +395,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                                     int subPolyIndex = subPoly.BoundPolys.Add(polyPart.Clone() as Poly2Ex);
                                 }
                                 Poly2Ex originalPoly = new Poly2Ex(new Poly2(subPoly.Polygon));
-                                MV moduleEl = new MV(subPoly.SuperProps, subPoly.BoundPolys, originalPoly, subPoly, this.mesh2D);
+                                MeshZone moduleEl = new MeshZone(subPoly.SuperProps, subPoly.BoundPolys, originalPoly, subPoly, this.mesh2D);
                                 femInput.Modules.Add(moduleEl);
                             }
                         }
@@ -406,7 +406,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
                     // those from plain elements.
                     if (this.PsiProps.Modus == ePsiThermModus.psiTherm_Module)
                     {
-                        foreach (MV superEl in femInput.Modules)
+                        foreach (MeshZone superEl in femInput.Modules)
                         {
                             superEl.SuperProps.IsModule = true;
                         }

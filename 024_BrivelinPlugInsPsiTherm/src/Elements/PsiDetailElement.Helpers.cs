@@ -191,7 +191,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 
         /// <summary>
         /// Limits the window cavities' conductivities by the convection EvaluateAreaHeatFlow finds in
-        /// them (another version's cavity model). No zone of this version is a cavity (MV.Material is
+        /// them (another version's cavity model). No zone of this version is a cavity (MeshZone.Material is
         /// its building material, never a WindowArea), so nothing is limited and the calculation goes
         /// on with the heat flow as solved.
         /// </summary>

@@ -5,7 +5,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
     /// <summary>
     /// A window cavity zone of another version's convection model (in no file; written from the
     /// calculation's callers): the air cavity's total heat flow and its conductivity scale in a
-    /// solved system. This version builds no such zone (MV.Material is a zone's building material).
+    /// solved system. This version builds no such zone (MeshZone.Material is a zone's building material).
     /// </summary>
     internal abstract class WindowArea
     {

@@ -21,9 +21,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         protected void O()
         {
             BBox2 all = null;
-            foreach (MV m in Modules)
+            foreach (MeshZone m in Modules)
             {
-                m.im = this;
+                m.OwnerMesh = this;
                 BBox2 box = m.Box();
                 if (box == null)
                 {
@@ -47,10 +47,10 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             }
             double size = Math.Max(all.max.x - all.min.x, all.max.y - all.min.y) / 40.0;
             List<Vector2> corners = new List<Vector2>();
-            foreach (MV m in Modules)
+            foreach (MeshZone m in Modules)
             {
-                m.Size = Math.Max(m.io.MaxElementSize > mc_min_eele ? m.io.MaxElementSize : size, size / 1.5);
-                foreach (Poly2Ex polygon in m.ip)
+                m.Size = Math.Max(m.ZoneProperties.MaxElementSize > mc_min_eele ? m.ZoneProperties.MaxElementSize : size, size / 1.5);
+                foreach (Poly2Ex polygon in m.Polygons)
                 {
                     foreach (Poly2 contour in polygon.Contours)
                     {
@@ -61,10 +61,10 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     }
                 }
             }
-            foreach (MV m in Modules)
+            foreach (MeshZone m in Modules)
             {
                 m.Rings.Clear();
-                foreach (Poly2Ex polygon in m.ip)
+                foreach (Poly2Ex polygon in m.Polygons)
                 {
                     foreach (Poly2 contour in polygon.Contours)
                     {
@@ -84,7 +84,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                             foreach (Vector2 c in corners)
                             {
                                 double t = ((c.x - a.x) * (b.x - a.x) + (c.y - a.y) * (b.y - a.y)) / (length * length);
-                                if (t * length > mc_tol_node && (1.0 - t) * length > mc_tol_node && MV.SegmentDistance(c, a, b) < mc_tol_node)
+                                if (t * length > mc_tol_node && (1.0 - t) * length > mc_tol_node && MeshZone.SegmentDistance(c, a, b) < mc_tol_node)
                                 {
                                     stops.Add(t);
                                 }
@@ -102,7 +102,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                 Vector2 to = new Vector2(a.x + (b.x - a.x) * stops[s + 1], a.y + (b.y - a.y) * stops[s + 1]);
                                 double h = m.Size;
                                 Vector2 middle = new Vector2((from.x + to.x) / 2, (from.y + to.y) / 2);
-                                foreach (MV other in Modules)
+                                foreach (MeshZone other in Modules)
                                 {
                                     if (!ReferenceEquals(other, m) && other.apv(middle))
                                     {
@@ -212,16 +212,16 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             int index = 1;
             for (int i = 0; i < Modules.Count; i++)
             {
-                MV m = Modules[i];
-                if (m.io.IsOrthotropic)
+                MeshZone m = Modules[i];
+                if (m.ZoneProperties.IsOrthotropic)
                 {
-                    heat.ExternStep003_SetMaterial(i + 1, m.io.Lambda, m.io.LambdaY);
+                    heat.ExternStep003_SetMaterial(i + 1, m.ZoneProperties.Lambda, m.ZoneProperties.LambdaY);
                 }
                 else
                 {
-                    heat.ExternStep003_SetMaterial(i + 1, m.io.LambdaMaterial);
+                    heat.ExternStep003_SetMaterial(i + 1, m.ZoneProperties.LambdaMaterial);
                 }
-                foreach (MeshElement element in m.iv)
+                foreach (MeshElement element in m.Elements)
                 {
                     SetElement(heat, i + 1, ref index, element, detail, false);
                 }

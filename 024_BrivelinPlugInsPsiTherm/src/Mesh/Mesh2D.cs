@@ -67,7 +67,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Liste der Meshmodule
         /// </summary>
-        public List<MV> Modules = new List<MV>();
+        public List<MeshZone> Modules = new List<MeshZone>();
         /// <summary>
         /// Die Gesamtheit aller Finiten Elemente
         /// </summary>
@@ -248,7 +248,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     Matrix4 zoom = Matrix4.Scaling(dZoomFactor, dZoomFactor, 1.0);
                     foreach (var mod in Modules)
                     {
-                        mod.io.FixElements.Clear();
+                        mod.ZoneProperties.FixElements.Clear();
                         mod.L(zoom);
 
                     }
@@ -259,9 +259,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     // polygon box found always replaces both corners.
                     Vector2 vLow = new Vector2(double.MaxValue, double.MaxValue);
                     Vector2 vHigh = new Vector2(double.MinValue, double.MinValue);
-                    foreach (MV net2d in Modules)
+                    foreach (MeshZone net2d in Modules)
                     {
-                        foreach (Poly2Ex polygon in net2d.ip)
+                        foreach (Poly2Ex polygon in net2d.Polygons)
                         {
                             BBox2 box = polygon.GetBBox();
                             if (box != null)
@@ -287,15 +287,15 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                         {
                             dZoomFactor = dModulelFaktor;
                             Matrix4 zoom = Matrix4.Scaling(dZoomFactor, dZoomFactor, 1.0);
-                            foreach (MV net2d in Modules)
+                            foreach (MeshZone net2d in Modules)
                             {
                                 net2d.L(zoom);
-                                net2d.io.IsModule = true;
+                                net2d.ZoneProperties.IsModule = true;
                                 if (bZoom)
                                 {
                                     // This size is in zoomed coordinates, so 0.005 corresponds to
                                     // 0.00005 in the original units.
-                                    net2d.io.MaxElementSize = 0.005d;
+                                    net2d.ZoneProperties.MaxElementSize = 0.005d;
                                 }
                             }
                         }
@@ -304,18 +304,18 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 O();
 
                 /// copy module
-                List<MV> mmul;
+                List<MeshZone> mmul;
 
                 // The modules are iterated through a copy because a List that changes during a
                 // foreach throws, and meshing a module writes into shared lists.
-                mmul = new List<MV>();
-                foreach (MV m in this.Modules)
+                mmul = new List<MeshZone>();
+                foreach (MeshZone m in this.Modules)
                 {
                     mmul.Add(m);
                 }
 
                 SendMeshInfo(TF.L(31940), Modules.Count);
-                foreach (MV m in mmul)
+                foreach (MeshZone m in mmul)
                 {
                     m.L(Elements);
                 }
@@ -499,7 +499,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     // The inverse scaling returns modules and nodes to the original units. For
                     // example, 30 becomes 0.3 again.
                     Matrix4 zoom = Matrix4.Scaling(1.0 / dZoomFactor, 1.0 / dZoomFactor, 1.0);
-                    foreach (MV net2d in Modules)
+                    foreach (MeshZone net2d in Modules)
                     {
                         net2d.L(zoom);
                     }
@@ -564,11 +564,11 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             {
                 foreach (var m in this.Modules)
                 {
-                    if (m.ir is ISuperElement)
+                    if (m.Element is ISuperElement)
                     {
-                        SuperElementBaseProperties sup = ((ISuperElement)m.ir).SuperProps;
+                        SuperElementBaseProperties sup = ((ISuperElement)m.Element).SuperProps;
                         sup.FixElements.Clear();
-                        foreach (var e in m.iv)
+                        foreach (var e in m.Elements)
                         {
                             MeshElement ie1 = e;
                             sup.FixElements.Add(new FemEleCoords(ie1.ToPolygon()));
@@ -632,7 +632,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// </summary>
         private void UpdateModules()
         {
-            foreach (MV m in Modules)
+            foreach (MeshZone m in Modules)
             {
                 m.T();
             }
@@ -644,27 +644,27 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         protected void AssignElementsToModules()
         {
             // Every module list is replaced first, then refilled from each element's ha. The cast
-            // requires every element's ha to be an MV.
-            foreach (MV m in Modules)
+            // requires every element's ha to be a MeshZone.
+            foreach (MeshZone m in Modules)
             {
-                m.iv = new List<MeshElement>();
+                m.Elements = new List<MeshElement>();
             }
             foreach (MeshElement e in Elements)
             {
-                ((MV)e.Owner).iv.Add(e);
+                ((MeshZone)e.Owner).Elements.Add(e);
             }
         }
 
         /// <summary>
         /// Sucht das erste andere Modul, das an der Kante p1-p2 anliegt
         /// </summary>
-        private static MV FindNeighbourModule(List<MV> modules, MV module, Vector2 p1, Vector2 p2)
+        private static MeshZone FindNeighbourModule(List<MeshZone> modules, MeshZone module, Vector2 p1, Vector2 p2)
         {
-            foreach (MV other in modules)
+            foreach (MeshZone other in modules)
             {
                 if (module.Equals(other)) continue;
 
-                foreach (Poly2Ex polygon in other.ip)
+                foreach (Poly2Ex polygon in other.Polygons)
                 {
                     foreach (Poly2 contour in polygon.Contours)
                     {
@@ -696,18 +696,18 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <summary>
         /// Sucht alle anderen Module, die an der Kante p1-p2 anliegen
         /// </summary>
-        private static List<MV> FindNeighbourModules(List<MV> modules, MV module, Vector2 p1, Vector2 p2)
+        private static List<MeshZone> FindNeighbourModules(List<MeshZone> modules, MeshZone module, Vector2 p1, Vector2 p2)
         {
-            List<MV> result = new List<MV>();
-            foreach (MV other in modules)
+            List<MeshZone> result = new List<MeshZone>();
+            foreach (MeshZone other in modules)
             {
                 if (module.Equals(other)) continue;
                 // Only modules flagged with L are considered. At most one hit per module is added,
                 // and the contour loop stops at the first match.
                 if (!other.IsModulePart) continue;
 
-                MV found = null;
-                foreach (Poly2 contour in other.iq.Contours)
+                MeshZone found = null;
+                foreach (Poly2 contour in other.OriginalPolygon.Contours)
                 {
                     for (int idx = 0; idx < contour.Points.Count; idx++)
                     {
@@ -771,9 +771,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             List<MeshElement> touched = new List<MeshElement>();
             double dist;
             List<MeshElement> invalid;
-            foreach (MV module in Modules)
+            foreach (MeshZone module in Modules)
             {
-                foreach (MeshEdge edge in module.it)
+                foreach (MeshEdge edge in module.BorderEdges)
                 {
                     if (!touched.Contains(edge.Element))
                     {
@@ -784,14 +784,14 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     if (edge.Length < mc_eps_lin) continue;
 
                     Vector2 dir = edge.GetVector() / edge.Length;
-                    foreach (MV other in Modules)
+                    foreach (MeshZone other in Modules)
                     {
                         if (module.Equals(other)) continue;
 
                         // Only node pairs closer than the smaller iz of the two modules, but
                         // farther apart than 1e-8, are merged.
-                        double maxDist = Math.Min(module.iz, other.iz);
-                        foreach (MeshEdge otherEdge in other.it)
+                        double maxDist = Math.Min(module.JoinDistance, other.JoinDistance);
+                        foreach (MeshEdge otherEdge in other.BorderEdges)
                         {
                             if (otherEdge.Length < mc_eps_lin) continue;
 
@@ -887,9 +887,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             List<MeshElement> touched = new List<MeshElement>();
             double dist;
             List<MeshElement> invalid;
-            foreach (MV module in Modules)
+            foreach (MeshZone module in Modules)
             {
-                foreach (MeshEdge edge in module.it)
+                foreach (MeshEdge edge in module.BorderEdges)
                 {
                     if (!touched.Contains(edge.Element))
                     {
@@ -898,15 +898,15 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     if (edge.Length < mc_eps_lin) continue;
 
                     Vector2 dir = edge.GetVector() / edge.Length;
-                    foreach (MV other in Modules)
+                    foreach (MeshZone other in Modules)
                     {
                         if (module.Equals(other)) continue;
                         // This variant only joins pairs where neither module is flagged with L.
                         // The flagged pairs are handled by JoinFlaggedModuleBorders.
                         if (module.IsModulePart || other.IsModulePart) continue;
 
-                        double maxDist = Math.Min(module.iz, other.iz);
-                        foreach (MeshEdge otherEdge in other.it)
+                        double maxDist = Math.Min(module.JoinDistance, other.JoinDistance);
+                        foreach (MeshEdge otherEdge in other.BorderEdges)
                         {
                             if (otherEdge.Length < mc_eps_lin) continue;
 
@@ -1012,9 +1012,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             List<MeshElement> touched = new List<MeshElement>();
             double dist;
             List<MeshElement> invalid;
-            foreach (MV module in Modules)
+            foreach (MeshZone module in Modules)
             {
-                foreach (MeshEdge edge in module.it)
+                foreach (MeshEdge edge in module.BorderEdges)
                 {
                     if (!touched.Contains(edge.Element))
                     {
@@ -1023,15 +1023,15 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     if (edge.Length < mc_eps_lin) continue;
 
                     Vector2 dir = edge.GetVector() / edge.Length;
-                    foreach (MV other in Modules)
+                    foreach (MeshZone other in Modules)
                     {
                         if (module.Equals(other)) continue;
                         // Only flagged neighbours are joined here, which complements
                         // JoinPlainModuleBorders.
                         if (!other.IsModulePart) continue;
 
-                        double maxDist = Math.Min(module.iz, other.iz);
-                        foreach (MeshEdge otherEdge in other.it)
+                        double maxDist = Math.Min(module.JoinDistance, other.JoinDistance);
+                        foreach (MeshEdge otherEdge in other.BorderEdges)
                         {
                             if (otherEdge.Length < mc_eps_lin) continue;
 
@@ -1137,9 +1137,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             List<MeshElement> touched = new List<MeshElement>();
             double dist;
             List<MeshElement> invalid;
-            foreach (MV module in Modules)
+            foreach (MeshZone module in Modules)
             {
-                foreach (MeshEdge edge in module.it)
+                foreach (MeshEdge edge in module.BorderEdges)
                 {
                     if (!touched.Contains(edge.Element))
                     {
@@ -1148,12 +1148,12 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     if (edge.Length < mc_eps_lin) continue;
 
                     Vector2 dir = edge.GetVector() / edge.Length;
-                    foreach (MV other in Modules)
+                    foreach (MeshZone other in Modules)
                     {
                         if (module.Equals(other)) continue;
                         if (!other.IsModulePart) continue;
 
-                        foreach (MeshEdge otherEdge in other.it)
+                        foreach (MeshEdge otherEdge in other.BorderEdges)
                         {
                             if (otherEdge.Length < mc_eps_lin) continue;
 
@@ -1182,7 +1182,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                         // Other border edges of the same module that end at the
                                         // old position are moved to the same target node, so the
                                         // ring stays closed.
-                                        foreach (MeshEdge second in module.it)
+                                        foreach (MeshEdge second in module.BorderEdges)
                                         {
                                             if (!ReferenceEquals(edge, second) && second.End.IsNear(vOwn, 0.00001))
                                             {
@@ -1218,7 +1218,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                             {
                                                 x.UpdateLength();
                                             }
-                                            foreach (MeshEdge second in module.it)
+                                            foreach (MeshEdge second in module.BorderEdges)
                                             {
                                                 if (!ReferenceEquals(edge, second) && second.Start.IsNear(vOwn, 0.005))
                                                 {
@@ -1487,9 +1487,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             {
                 // The removed element is also taken out of its module's iv, so module lists never
                 // keep dropped elements.
-                if (rd.Owner != null &&  rd.Owner is MV )
+                if (rd.Owner != null &&  rd.Owner is MeshZone )
                 {
-                    ((MV)rd.Owner).iv.Remove(rd);
+                    ((MeshZone)rd.Owner).Elements.Remove(rd);
                 }
                 Elements.Remove(rd);
                 
@@ -1806,11 +1806,11 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 {
                     GetInfoTriangles(true, 6.0, 99999);
                 }
-                foreach (MV m in Modules)
+                foreach (MeshZone m in Modules)
                 {
                     m.H();
                 }
-                foreach (MV m in Modules)
+                foreach (MeshZone m in Modules)
                 {
                     m.M(8, 0.001);
                 }
@@ -1859,14 +1859,14 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             {
                 return GetOrAddNode(node);
             }
-            MV module = element.Owner as MV;
+            MeshZone module = element.Owner as MeshZone;
             if (module == null)
             {
                 return GetOrAddNode(node);
             }
             // The module's own nodes are searched first; a hit there is cheaper than the full
             // global scan. New nodes are added to both lists.
-            foreach (MeshNode k in module.iu)
+            foreach (MeshNode k in module.Nodes)
             {
                 if (k.IsSameAs(node))
                 {
@@ -1886,7 +1886,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 node.Edges.Clear();
             }
             Knoten.Add(node);
-            module.iu.Add(node);
+            module.Nodes.Add(node);
             return node;
         }
 
@@ -2059,9 +2059,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             {
                 int iCount = 0;
                 int iPart = Math.Max(1, Elements.Count / 10);
-                foreach (MV m in Modules)
+                foreach (MeshZone m in Modules)
                 {
-                    m.iu.Clear();
+                    m.Nodes.Clear();
                 }
                 foreach (MeshElement e in Elements)
                 {

@@ -9,68 +9,68 @@ using Brivelin.PlugIns.PsiTherm.Mesh;
 namespace A
 {
     /// <summary>
-    /// A material zone of the detail in its mesh: the zone's properties io, its polygons ip, the
-    /// polygon of the module part it was cut from iq (null for a plain zone), the element ir it
-    /// comes from, the mesh im it belongs to, its border edges it, nodes iu and elements iv, the
-    /// distance iz below which its border nodes are joined with a neighbour's, and its element
+    /// A material zone of the detail in its mesh: the zone's properties ZoneProperties, its polygons Polygons, the
+    /// polygon of the module part it was cut from OriginalPolygon (null for a plain zone), the element Element it
+    /// comes from, the mesh OwnerMesh it belongs to, its border edges BorderEdges, nodes Nodes and elements Elements, the
+    /// distance JoinDistance below which its border nodes are joined with a neighbour's, and its element
     /// size. The mesh sets the zone's contours with the points of its neighbours and its border
     /// division (Rings) before the zone is meshed.
     /// </summary>
-    internal class MV
+    internal class MeshZone
     {
-        public SuperElementBaseProperties io;
-        public Poly2ExList ip;
-        public Poly2Ex iq;
-        public object ir;
-        public Mesh2D im;
-        public List<MeshEdge> it = new List<MeshEdge>();
-        public List<MeshNode> iu = new List<MeshNode>();
-        public List<MeshElement> iv = new List<MeshElement>();
-        public double iz = 10.0 * Mesh2D.mc_tol_node;
+        public SuperElementBaseProperties ZoneProperties;
+        public Poly2ExList Polygons;
+        public Poly2Ex OriginalPolygon;
+        public object Element;
+        public Mesh2D OwnerMesh;
+        public List<MeshEdge> BorderEdges = new List<MeshEdge>();
+        public List<MeshNode> Nodes = new List<MeshNode>();
+        public List<MeshElement> Elements = new List<MeshElement>();
+        public double JoinDistance = 10.0 * Mesh2D.mc_tol_node;
         internal double Size;
         internal List<List<Vector2>> Rings = new List<List<Vector2>>();
         /// <summary>The zone's material (its super element's), the heat flows the window cavity model of the calculation sets, and its interfaces to neighbouring zones (none in this version).</summary>
-        internal object Material { get { return io != null ? io.Material : null; } }
+        internal object Material { get { return ZoneProperties != null ? ZoneProperties.Material : null; } }
         internal double HeatFlow;
         internal double ConvectionHeatFlow;
         internal List<Brivelin.PlugIns.PsiTherm.Elements.IAreaInterfaceHeatElement> InterfaceHeatElements = new List<Brivelin.PlugIns.PsiTherm.Elements.IAreaInterfaceHeatElement>();
         private HashSet<int> cells = new HashSet<int>();
 
-        public MV(SuperElementBaseProperties props, Poly2ExList polygons, object element, Mesh2D mesh)
+        public MeshZone(SuperElementBaseProperties props, Poly2ExList polygons, object element, Mesh2D mesh)
         {
-            io = props;
-            ip = polygons;
-            ir = element;
-            im = mesh;
+            ZoneProperties = props;
+            Polygons = polygons;
+            Element = element;
+            OwnerMesh = mesh;
             Size = props.MaxElementSize;
         }
 
-        public MV(SuperElementBaseProperties props, Poly2ExList polygons, Poly2Ex original, object element, Mesh2D mesh)
+        public MeshZone(SuperElementBaseProperties props, Poly2ExList polygons, Poly2Ex original, object element, Mesh2D mesh)
             : this(props, polygons, element, mesh)
         {
-            iq = original;
+            OriginalPolygon = original;
         }
 
         public SuperElementBaseProperties SuperProps
         {
-            get { return io; }
+            get { return ZoneProperties; }
         }
 
-        /// <summary>A part cut from a module symbol (it keeps the symbol's polygon iq).</summary>
+        /// <summary>A part cut from a module symbol (it keeps the symbol's polygon OriginalPolygon).</summary>
         public bool IsModulePart
         {
-            get { return iq != null; }
+            get { return OriginalPolygon != null; }
         }
 
         public void L(Matrix4 matrix)
         {
-            foreach (Poly2Ex polygon in ip)
+            foreach (Poly2Ex polygon in Polygons)
             {
                 polygon.Transform(matrix);
             }
-            if (iq != null)
+            if (OriginalPolygon != null)
             {
-                iq.Transform(matrix);
+                OriginalPolygon.Transform(matrix);
             }
         }
 
@@ -82,8 +82,8 @@ namespace A
         /// </summary>
         public void L(List<MeshElement> elements)
         {
-            iv.Clear();
-            iu.Clear();
+            Elements.Clear();
+            Nodes.Clear();
             List<Vector2> points = new List<Vector2>();
             List<bool> onRing = new List<bool>();
             foreach (List<Vector2> ring in Rings)
@@ -144,7 +144,7 @@ namespace A
                     new MeshEdge(corner[1], corner[2], corner[1].DistanceTo(corner[2])),
                     new MeshEdge(corner[2], corner[0], corner[2].DistanceTo(corner[0])));
                 element.Area = Math.Abs(area);
-                iv.Add(element);
+                Elements.Add(element);
                 elements.Add(element);
             }
             T();
@@ -154,13 +154,13 @@ namespace A
         public MeshNode L(Vector2 point)
         {
             MeshNode node = new MeshNode(point.x, point.y);
-            if (im != null)
+            if (OwnerMesh != null)
             {
-                node = im.H(node);
+                node = OwnerMesh.H(node);
             }
-            if (!iu.Contains(node))
+            if (!Nodes.Contains(node))
             {
-                iu.Add(node);
+                Nodes.Add(node);
             }
             return node;
         }
@@ -194,21 +194,21 @@ namespace A
         /// </summary>
         public void T()
         {
-            it.Clear();
-            iu.Clear();
+            BorderEdges.Clear();
+            Nodes.Clear();
             Dictionary<Tuple<MeshNode, MeshNode>, MeshEdge> byNodes = new Dictionary<Tuple<MeshNode, MeshNode>, MeshEdge>();
-            foreach (MeshElement element in iv)
+            foreach (MeshElement element in Elements)
             {
                 foreach (MeshEdge edge in element.Edges)
                 {
                     byNodes[Tuple.Create(edge.Start, edge.End)] = edge;
-                    if (!iu.Contains(edge.Start))
+                    if (!Nodes.Contains(edge.Start))
                     {
-                        iu.Add(edge.Start);
+                        Nodes.Add(edge.Start);
                     }
                 }
             }
-            foreach (MeshElement element in iv)
+            foreach (MeshElement element in Elements)
             {
                 foreach (MeshEdge edge in element.Edges)
                 {
@@ -220,7 +220,7 @@ namespace A
                     }
                     else
                     {
-                        it.Add(edge);
+                        BorderEdges.Add(edge);
                     }
                 }
             }
@@ -239,7 +239,7 @@ namespace A
             for (int pass = 0; pass < 5; pass++)
             {
                 List<MeshEdge> longEdges = new List<MeshEdge>();
-                foreach (MeshElement element in iv)
+                foreach (MeshElement element in Elements)
                 {
                     MeshEdge longest = element.Edges[0];
                     foreach (MeshEdge edge in element.Edges)
@@ -266,14 +266,14 @@ namespace A
                 }
                 foreach (MeshElement element in created)
                 {
-                    MV owner = element.Owner as MV;
+                    MeshZone owner = element.Owner as MeshZone;
                     if (owner != null)
                     {
-                        owner.iv.Add(element);
+                        owner.Elements.Add(element);
                     }
-                    if (im != null)
+                    if (OwnerMesh != null)
                     {
-                        im.Elements.Add(element);
+                        OwnerMesh.Elements.Add(element);
                     }
                 }
             }
@@ -291,12 +291,12 @@ namespace A
             Dictionary<MeshNode, List<MeshNode>> neighbours = new Dictionary<MeshNode, List<MeshNode>>();
             HashSet<MeshNode> border = new HashSet<MeshNode>();
             T();
-            foreach (MeshEdge edge in it)
+            foreach (MeshEdge edge in BorderEdges)
             {
                 border.Add(edge.Start);
                 border.Add(edge.End);
             }
-            foreach (MeshElement element in iv)
+            foreach (MeshElement element in Elements)
             {
                 foreach (MeshEdge edge in element.Edges)
                 {
@@ -349,7 +349,7 @@ namespace A
                     break;
                 }
             }
-            foreach (MeshElement element in iv)
+            foreach (MeshElement element in Elements)
             {
                 element.UpdateEdgeLengths();
                 element.Area = element.GetSignedArea();
@@ -359,7 +359,7 @@ namespace A
         /// <summary>The point lies on a contour of the zone.</summary>
         public bool apv(Vector2 point)
         {
-            foreach (Poly2Ex polygon in ip)
+            foreach (Poly2Ex polygon in Polygons)
             {
                 foreach (Poly2 contour in polygon.Contours)
                 {
@@ -379,23 +379,23 @@ namespace A
         /// <summary>The point is a corner of the zone (it keeps its place when borders are joined).</summary>
         public bool H(Vector2 point)
         {
-            return IsCorner(ip, point);
+            return IsCorner(Polygons, point);
         }
 
         public bool P(Vector2 point)
         {
-            return IsCorner(ip, point);
+            return IsCorner(Polygons, point);
         }
 
         /// <summary>The point is a corner of the module part's symbol polygon (of the zone where it has none).</summary>
         public bool T(Vector2 point)
         {
-            if (iq == null)
+            if (OriginalPolygon == null)
             {
-                return IsCorner(ip, point);
+                return IsCorner(Polygons, point);
             }
             Poly2ExList original = new Poly2ExList();
-            original.Add(iq);
+            original.Add(OriginalPolygon);
             return IsCorner(original, point);
         }
 
@@ -420,7 +420,7 @@ namespace A
         /// <summary>Inside the zone: inside an odd number of the contours of one of its polygons.</summary>
         internal bool Contains(Vector2 point)
         {
-            foreach (Poly2Ex polygon in ip)
+            foreach (Poly2Ex polygon in Polygons)
             {
                 int count = 0;
                 foreach (Poly2 contour in polygon.Contours)
@@ -441,7 +441,7 @@ namespace A
         internal BBox2 Box()
         {
             BBox2 result = null;
-            foreach (Poly2Ex polygon in ip)
+            foreach (Poly2Ex polygon in Polygons)
             {
                 BBox2 box = polygon.GetBBox();
                 if (box == null)
