@@ -29,7 +29,7 @@ namespace Brivelin.PlugIns.PsiTherm
 		private Infragistics.Win.Misc.UltraButton mBtnBack;
 		private Infragistics.Win.Misc.UltraButton mBtnNext;
 		private Infragistics.Win.Misc.UltraButton mBtnOK;
-		private A.DV mModLinePropertyCtrl;
+		private A.ModLinePropertyCtrl mModLinePropertyCtrl;
 		private Brivelin.PlugIns.PsiTherm.L2DMatrix.RoomPairCrtl mRoomPairControl;
 		private Infragistics.Win.UltraWinTabControl.UltraTabPageControl mPropertyTabPage3;
 		private Infragistics.Win.UltraWinTabControl.UltraTabPageControl mPropertyTabPage4;
@@ -150,7 +150,7 @@ namespace Brivelin.PlugIns.PsiTherm
         /// </summary>
         private void HandleLayout(object sender, LayoutEventArgs e)
         {
-            mModLinePropertyCtrl.L(false);
+            mModLinePropertyCtrl.UpdateBoundaryGrid(false);
         }
 
         /// <summary>
@@ -277,7 +277,7 @@ namespace Brivelin.PlugIns.PsiTherm
             this.mBtnBack = new Infragistics.Win.Misc.UltraButton();
             this.mBtnNext = new Infragistics.Win.Misc.UltraButton();
             this.mBtnOK = new Infragistics.Win.Misc.UltraButton();
-            this.mModLinePropertyCtrl = new A.DV();
+            this.mModLinePropertyCtrl = new A.ModLinePropertyCtrl();
             this.mRoomPairControl = new Brivelin.PlugIns.PsiTherm.L2DMatrix.RoomPairCrtl();
             this.mCalcL2DCtrl = new Brivelin.PlugIns.PsiTherm.L2DMatrix.CalcL2DMatrixCrtl();
             this.mCalcPsiCtrl = new Brivelin.PlugIns.PsiTherm.L2DMatrix.CalcPsiValueCrtl();

@@ -18,7 +18,7 @@ using ResourceHelper = Brivelin.PlugIns.PsiTherm.ResourceHelper;
 namespace A
 {
 
-  internal class DV: UserControl
+  internal class ModLinePropertyCtrl: UserControl
   {
 
     private bool isUpdating;
@@ -37,7 +37,7 @@ namespace A
     private Infragistics.Win.UltraWinEditors.UltraTextEditor infoTextEditor;
     private Infragistics.Win.Misc.UltraButton resetRoomsButton;
 
-    public DV()
+    public ModLinePropertyCtrl()
     {
       InitializeComponent();
       elementView.PMEventHandler += new L2DView.PMEvent(OnSetVisibility);
@@ -131,7 +131,7 @@ namespace A
       }
     }
 
-    public void L(bool suppressFill)
+    public void UpdateBoundaryGrid(bool suppressFill)
     {
       try
       {
