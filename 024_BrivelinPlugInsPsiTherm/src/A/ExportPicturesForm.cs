@@ -11,7 +11,7 @@ namespace A{
 /// Form that previews four images of the owner's current view. Each PictureBox keeps its designer
 /// image when the matching image is null.
 /// </summary>
-internal class IV : Form
+internal class ExportPicturesForm : Form
 {
  private PsiExportController owner;
  private System.ComponentModel.IContainer components;
@@ -26,12 +26,12 @@ internal class IV : Form
  private PictureBox pictureSide5;
  private PictureBox pictureSide6;
  private PictureBox pictureSide7;
- public IV() { InitializeComponent(); }
+ public ExportPicturesForm() { InitializeComponent(); }
  /// <summary>
  /// The owner must be set before Load fires, because FormLoad reads owner.ge. The parameterless
  /// constructor leaves it null.
  /// </summary>
- public IV(PsiExportController owner):this(){this.owner=owner;}
+ public ExportPicturesForm(PsiExportController owner):this(){this.owner=owner;}
  /// <summary>
  /// Fills the four large boxes only. The seven side boxes are never assigned an image here.
  /// </summary>
