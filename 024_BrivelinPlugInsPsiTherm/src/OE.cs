@@ -5,12 +5,12 @@ public ListLabel gf;
 private ProjectSiteAdressData siteAddress;
 private ProjectPlannerAdressData plannerAddress;
 private PsiDetailElement detailElement;
-private YE logoInfo;
+private PlannerLogo logoInfo;
 private string licenceCompanyKey;
 private string licenceCompany;
 public PsiExportController(PsiThermMainCrtl mainControl)
 {
-logoInfo = new YE();
+logoInfo = new PlannerLogo();
 licenceCompanyKey = TF.L(31352);
 licenceCompany = "";
 this.ge = mainControl;

@@ -6,7 +6,7 @@ namespace A
   /// The planner logo of the printout: whether the product version carries one (L), whether its
   /// picture could be loaded (M) and the picture (P).
   /// </summary>
-  internal class YE
+  internal class PlannerLogo
   {
     public bool L;
     public bool M;
