@@ -639,21 +639,21 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         /// </summary>
         private bool CutUpStep(MacroMesh mesh, MeshSuperElement meshEle, ref List<MacroSolidSurface> faceList, List<MacroBaseEle> cutUpList)
         {
-            A.QS graph = CreateFaceGraph(mesh, faceList, true);
+            A.FaceGraph graph = CreateFaceGraph(mesh, faceList, true);
 
-            List<A.QS> partTets = graph.aax();
+            List<A.FaceGraph> partTets = graph.SplitParts();
             if (partTets != null)
             {
                 if (partTets.Count > 0)
                 {
-                    foreach (A.QS csgp in partTets)
+                    foreach (A.FaceGraph csgp in partTets)
                     {
                         //Liste mit allen Flächen...
                         List<MacroSolidSurface> _allFaces = new List<MacroSolidSurface>();
-                        foreach (A.QS.HS face in csgp.eu)
+                        foreach (A.FaceGraph.GraphFace face in csgp.Faces)
                         {
-                            A.QS.HS partFace = face;
-                            _allFaces.Add(partFace.xw);
+                            A.FaceGraph.GraphFace partFace = face;
+                            _allFaces.Add(partFace.Face);
                         }
 
                         //Entferne alle Flächen von den Flächen
@@ -683,9 +683,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 
         /// <summary>
         /// Repeatedly picks a node to cut off: nodes with three neighbours first, then nodes with
-        /// four; when graph.eq is set, nodes with a neighbour whose xp is set are preferred.
+        /// four; when graph.CheckEdges is set, nodes with a neighbour whose OnEdge is set are preferred.
         /// </summary>
-        private bool CutUpPart(MacroMesh mesh, MeshSuperElement meshEle, A.QS graph, ref List<MacroSolidSurface> faceList, List<MacroBaseEle> cutUpList)
+        private bool CutUpPart(MacroMesh mesh, MeshSuperElement meshEle, A.FaceGraph graph, ref List<MacroSolidSurface> faceList, List<MacroBaseEle> cutUpList)
         {
             CutUpResult result = CutUpResult.Done;
             // Nodes whose cut returned Retry are listed here and never chosen again, so each retry
@@ -699,25 +699,25 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 
                 List<MacroBaseEle> newTetras = new List<MacroBaseEle>();
 
-                A.QS.TS cutNode = null;
+                A.FaceGraph.GraphNode cutNode = null;
 
                 #region A. Innere
-                if (graph.eq)
+                if (graph.CheckEdges)
                 {
-                    foreach (A.QS.TS node in graph.et)
+                    foreach (A.FaceGraph.GraphNode node in graph.Nodes)
                     {
-                        if (node.xq.Count == 3)
+                        if (node.Neighbours.Count == 3)
                         {
 
-                            if (!toIgnore.Contains(node.M))
+                            if (!toIgnore.Contains(node.MeshIndex))
                             {
                                 //nur edge-nodes zählen
-                                if (!node.xp)
+                                if (!node.OnEdge)
                                 {
                                     int cnt = 0;
-                                    foreach (int ind in node.xq)
+                                    foreach (int ind in node.Neighbours)
                                     {
-                                        if (graph.et[ind].xp == true)
+                                        if (graph.Nodes[ind].OnEdge == true)
                                             cnt++;
                                     }
 
@@ -735,14 +735,14 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                 if (cutNode == null)
                 {
                     //1.1.2. Versuche wenigsten ein Tetraeder zu machen !!!!           
-                    foreach (A.QS.TS node in graph.et)
+                    foreach (A.FaceGraph.GraphNode node in graph.Nodes)
                     {
-                        if (node.xq.Count == 3)
+                        if (node.Neighbours.Count == 3)
                         {
 
-                            if (!toIgnore.Contains(node.M))
+                            if (!toIgnore.Contains(node.MeshIndex))
                             {
-                                if (!node.xp)
+                                if (!node.OnEdge)
                                 {
                                     cutNode = node;
                                     break;
@@ -757,22 +757,22 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 
                 if (cutNode == null)
                 {
-                    if (graph.eq)
+                    if (graph.CheckEdges)
                     {
-                        foreach (A.QS.TS node in graph.et)
+                        foreach (A.FaceGraph.GraphNode node in graph.Nodes)
                         {
-                            if (node.xq.Count == 4)
+                            if (node.Neighbours.Count == 4)
                             {
 
-                                if (!toIgnore.Contains(node.M))
+                                if (!toIgnore.Contains(node.MeshIndex))
                                 {
                                     //nur edge-nodes zählen
-                                    if (!node.xp)
+                                    if (!node.OnEdge)
                                     {
                                         int cnt = 0;
-                                        foreach (int ind in node.xq)
+                                        foreach (int ind in node.Neighbours)
                                         {
-                                            if (graph.et[ind].xp == true)
+                                            if (graph.Nodes[ind].OnEdge == true)
                                                 cnt++;
                                         }
 
@@ -790,13 +790,13 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                     if (cutNode == null)
                     {
                         //1.1.2. Versuche wenigsten ein Tetraeder zu machen !!!!           
-                        foreach (A.QS.TS node in graph.et)
+                        foreach (A.FaceGraph.GraphNode node in graph.Nodes)
                         {
-                            if (node.xq.Count == 4)
+                            if (node.Neighbours.Count == 4)
                             {
-                                if (!toIgnore.Contains(node.M))
+                                if (!toIgnore.Contains(node.MeshIndex))
                                 {
-                                    if (!node.xp)
+                                    if (!node.OnEdge)
                                     {
                                         cutNode = node;
                                         break;
@@ -832,7 +832,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                 else if (result == CutUpResult.Retry)
                 {
                     if (cutNode != null)
-                        toIgnore.Add(cutNode.M);
+                        toIgnore.Add(cutNode.MeshIndex);
                 }
                 else
                 {
@@ -842,14 +842,14 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             return false;
         }
 
-        private static A.QS CreateFaceGraph(MacroMesh mesh, List<MacroSolidSurface> faceList, bool checkEdges)
+        private static A.FaceGraph CreateFaceGraph(MacroMesh mesh, List<MacroSolidSurface> faceList, bool checkEdges)
         {
-            A.QS graph = new A.QS(mesh, checkEdges);
+            A.FaceGraph graph = new A.FaceGraph(mesh, checkEdges);
             foreach (MacroSolidSurface aface in faceList)
             {
-                graph.L(aface);
+                graph.AddFace(aface);
             }
-            graph.M();
+            graph.LinkNodes();
             return graph;
         }
         /// <summary>
@@ -857,14 +857,14 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         /// node order chosen by the side of the cut node relative to their plane so the orientation
         /// is consistent.
         /// </summary>
-        private static CutUpResult CutOffNodeWithFourNeighbours(MacroMesh mesh, MeshSuperElement meshEle, List<MacroSolidSurface> faceList, List<MacroBaseEle> tetraList, A.QS graph, A.QS.TS node)
+        private static CutUpResult CutOffNodeWithFourNeighbours(MacroMesh mesh, MeshSuperElement meshEle, List<MacroSolidSurface> faceList, List<MacroBaseEle> tetraList, A.FaceGraph graph, A.FaceGraph.GraphNode node)
         {
-            int outherIndex = node.M;
+            int outherIndex = node.MeshIndex;
 
-            int node1 = graph.et[node.xq[0]].M;
-            int node2 = graph.et[node.xq[1]].M;
-            int node3 = graph.et[node.xq[2]].M;
-            int node4 = graph.et[node.xq[3]].M;
+            int node1 = graph.Nodes[node.Neighbours[0]].MeshIndex;
+            int node2 = graph.Nodes[node.Neighbours[1]].MeshIndex;
+            int node3 = graph.Nodes[node.Neighbours[2]].MeshIndex;
+            int node4 = graph.Nodes[node.Neighbours[3]].MeshIndex;
             MacroTetraeder tetra = null;
             MacroTetraeder tetra2 = null;
 
@@ -941,7 +941,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                     return CutUpResult.Retry;
                 }
                 //Entferne den Knoten aus den Flächen
-                if (RemoveNodeFromFaces(faceList, outherIndex, mesh, graph.eq) != CutUpResult.Done)
+                if (RemoveNodeFromFaces(faceList, outherIndex, mesh, graph.CheckEdges) != CutUpResult.Done)
                 {
                     return CutUpResult.Retry;
                 }
@@ -955,7 +955,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                 MacroSolidSurface meineFlaeche = new MacroSolidSurface(rotvertice);
                 faceList.Add(meineFlaeche);
 
-                if (A.QS.L(mesh, faceList, graph.eq))
+                if (A.FaceGraph.FailsToClose(mesh, faceList, graph.CheckEdges))
                 {
                     return CutUpResult.Retry;
                 }
@@ -968,12 +968,12 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                 // lines that crosses a triangle edge strictly inside both segments (parameters
                 // between 0.0001 and 0.9999) marks the neighbour left out of the second
                 // tetrahedron.
-                int outIndex = graph.et[node.xq[3]].M;
+                int outIndex = graph.Nodes[node.Neighbours[3]].MeshIndex;
                 Vector2 p1 = mat.MultPointUV(mesh.coords[outIndex].coord);
                 int position = -1;
                 for (int i = 0; i < 3 && position < 0; i++)
                 {
-                    int inIndex = graph.et[node.xq[i]].M;
+                    int inIndex = graph.Nodes[node.Neighbours[i]].MeshIndex;
                     Line2 l = new Line2(p1, mat.MultPointUV(mesh.coords[inIndex].coord));
                     foreach (Line2 l2 in lines)
                     {
@@ -1006,11 +1006,11 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                     {
                         if (rt1 < 0)
                         {
-                            rt1 = graph.et[node.xq[i]].M;
+                            rt1 = graph.Nodes[node.Neighbours[i]].MeshIndex;
                         }
                         else if (rt2 < 0)
                         {
-                            rt2 = graph.et[node.xq[i]].M;
+                            rt2 = graph.Nodes[node.Neighbours[i]].MeshIndex;
                         }
                     }
                 }
@@ -1038,7 +1038,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                 }
 
                 //Entferne den Knoten aus den Flächen
-                if (RemoveNodeFromFaces(faceList, outherIndex, mesh, graph.eq) != CutUpResult.Done)
+                if (RemoveNodeFromFaces(faceList, outherIndex, mesh, graph.CheckEdges) != CutUpResult.Done)
                 {
                     return CutUpResult.Retry;
                 }
@@ -1061,8 +1061,8 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                 }
             }
 
-            // A true result from A.QS.L turns the cut into Retry so another node is tried.
-            if (A.QS.L(mesh, faceList, graph.eq))
+            // A true result from A.FaceGraph.FailsToClose turns the cut into Retry so another node is tried.
+            if (A.FaceGraph.FailsToClose(mesh, faceList, graph.CheckEdges))
             {
                 return CutUpResult.Retry;
             }
@@ -1076,19 +1076,19 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         /// 1e-10 above the plane through its neighbours, the second and third neighbours are
         /// swapped to keep the orientation.
         /// </summary>
-        private static CutUpResult CutOffNodeWithThreeNeighbours(MacroMesh mesh, MeshSuperElement meshEle, List<MacroSolidSurface> faceList, List<MacroBaseEle> tetraList, A.QS graph, A.QS.TS node)
+        private static CutUpResult CutOffNodeWithThreeNeighbours(MacroMesh mesh, MeshSuperElement meshEle, List<MacroSolidSurface> faceList, List<MacroBaseEle> tetraList, A.FaceGraph graph, A.FaceGraph.GraphNode node)
         {
-            int _1index = graph.et[node.xq[0]].M;
-            int _2index = graph.et[node.xq[1]].M;
-            int _3index = graph.et[node.xq[2]].M;
-            int outherIndex = node.M;
+            int _1index = graph.Nodes[node.Neighbours[0]].MeshIndex;
+            int _2index = graph.Nodes[node.Neighbours[1]].MeshIndex;
+            int _3index = graph.Nodes[node.Neighbours[2]].MeshIndex;
+            int outherIndex = node.MeshIndex;
             Plane testEbene = new Plane(mesh.coords[_1index].coord, mesh.coords[_2index].coord, mesh.coords[_3index].coord);
 
             if (testEbene.GetDistance(mesh.coords[outherIndex].coord) > 0.0000000001)
             {
-                _1index = graph.et[node.xq[0]].M;
-                _2index = graph.et[node.xq[2]].M;
-                _3index = graph.et[node.xq[1]].M;
+                _1index = graph.Nodes[node.Neighbours[0]].MeshIndex;
+                _2index = graph.Nodes[node.Neighbours[2]].MeshIndex;
+                _3index = graph.Nodes[node.Neighbours[1]].MeshIndex;
             }
 
             MacroTetraeder tetra = new MacroTetraeder(meshEle.SuperEleRef, _1index, _2index, _3index, outherIndex, false);
@@ -1096,7 +1096,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             tetraList.Add(tetra);
             // If the node cannot be removed from the faces, the tetrahedron is dropped with
             // newTetras and another node is tried.
-            if (RemoveNodeFromFaces(faceList, outherIndex, mesh, graph.eq) != CutUpResult.Done)
+            if (RemoveNodeFromFaces(faceList, outherIndex, mesh, graph.CheckEdges) != CutUpResult.Done)
             {
                 return CutUpResult.Retry;
             }
@@ -1113,7 +1113,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             //Fügen Sie die bestehenden Flächen hinzu...
             faceList.Add(toAdd);
 
-            if (A.QS.L(mesh, faceList, graph.eq))
+            if (A.FaceGraph.FailsToClose(mesh, faceList, graph.CheckEdges))
             {
                 return CutUpResult.Retry;
             }
@@ -1192,56 +1192,56 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             }
 
             MacroMesh mesh = parent.ParentDetail.DataMacroMesh;
-            A.QS graph = new A.QS(mesh, false);
+            A.FaceGraph graph = new A.FaceGraph(mesh, false);
             foreach (MacroSolidSurface fa in faceListRest)
             {
-                graph.L(fa);
+                graph.AddFace(fa);
             }
-            graph.L();
-            graph.M();
+            graph.DropDegenerateFaces();
+            graph.LinkNodes();
 
             List<MacroBaseEle> tetraList = new List<MacroBaseEle>();
 
-            A.QS.TS[] p = new A.QS.TS[5];
-            foreach (A.QS.HS face in graph.eu)
+            A.FaceGraph.GraphNode[] p = new A.FaceGraph.GraphNode[5];
+            foreach (A.FaceGraph.GraphFace face in graph.Faces)
             {
                 int i1 = 0;
                 int i2 = 1;
                 int i3 = 2;
-                p[1] = graph.et[face.L[i1]];
-                p[2] = graph.et[face.L[i2]];
-                p[3] = graph.et[face.L[i3 % face.L.Length]];
+                p[1] = graph.Nodes[face.NodePositions[i1]];
+                p[2] = graph.Nodes[face.NodePositions[i2]];
+                p[3] = graph.Nodes[face.NodePositions[i3 % face.NodePositions.Length]];
                 p[4] = null;
 
                 List<MacroBaseEle> newTetras = new List<MacroBaseEle>();
 
-                Plane plane = new Plane(mesh.coords[p[1].M].coord, mesh.coords[p[2].M].coord, mesh.coords[p[3].M].coord);
+                Plane plane = new Plane(mesh.coords[p[1].MeshIndex].coord, mesh.coords[p[2].MeshIndex].coord, mesh.coords[p[3].MeshIndex].coord);
                 List<MacroSolidSurface> planeFaces = GetFacesOnPlane(plane, mesh, tetraList);
 
                 // The case branches below move i1, i2, i3 and j inside the loop, so the fan start
                 // and the loop bound are not fixed at face.L.Length.
-                for (int j = face.L.Length; i3 < j; i3++)
+                for (int j = face.NodePositions.Length; i3 < j; i3++)
                 {
                     p[4] = null;
-                    p[1] = graph.et[face.L[i1]];
-                    p[2] = graph.et[face.L[i2 % face.L.Length]];
-                    p[3] = graph.et[face.L[i3 % face.L.Length]];
+                    p[1] = graph.Nodes[face.NodePositions[i1]];
+                    p[2] = graph.Nodes[face.NodePositions[i2 % face.NodePositions.Length]];
+                    p[3] = graph.Nodes[face.NodePositions[i3 % face.NodePositions.Length]];
 
                     //FALL 1, 2 unsichtbare Flächen vorhanden
-                    if (IsNodeOnFaces(planeFaces, mesh, p[1]) && IsNodeOnFaces(planeFaces, mesh, p[2]) && (IsEdgeOnPlaneOfTetra(plane, p[3].M, p[1].M, mesh, tetraList) || !IsTriangleNotOnFaces(planeFaces, mesh, p)))
+                    if (IsNodeOnFaces(planeFaces, mesh, p[1]) && IsNodeOnFaces(planeFaces, mesh, p[2]) && (IsEdgeOnPlaneOfTetra(plane, p[3].MeshIndex, p[1].MeshIndex, mesh, tetraList) || !IsTriangleNotOnFaces(planeFaces, mesh, p)))
                     {
                         // Both first nodes lie on faces of tetrahedra already in this plane, so
                         // the fan start moves on to i2 and the bound is widened by one.
                         i1 = i2;
                         i3 = i2 + 1;
-                        j = face.L.Length + 1;
+                        j = face.NodePositions.Length + 1;
                     }
                     //fall 2, eine unsichtbare Fläche vorhanden
-                    else if (IsEdgeOnPlaneOfTetra(plane, p[1].M, p[2].M, mesh, tetraList) || IsEdgeOnPlaneOfTetra(plane, p[2].M, p[3].M, mesh, tetraList) || IsEdgeOnPlaneOfTetra(plane, p[3].M, p[1].M, mesh, tetraList))
+                    else if (IsEdgeOnPlaneOfTetra(plane, p[1].MeshIndex, p[2].MeshIndex, mesh, tetraList) || IsEdgeOnPlaneOfTetra(plane, p[2].MeshIndex, p[3].MeshIndex, mesh, tetraList) || IsEdgeOnPlaneOfTetra(plane, p[3].MeshIndex, p[1].MeshIndex, mesh, tetraList))
                     {
-                        for (int i = i1 + 1; i < face.L.Length; i++)
+                        for (int i = i1 + 1; i < face.NodePositions.Length; i++)
                         {
-                            A.QS.TS pm = graph.et[face.L[(i + 1) % face.L.Length]];
+                            A.FaceGraph.GraphNode pm = graph.Nodes[face.NodePositions[(i + 1) % face.NodePositions.Length]];
                             if (!IsNodeOnFaces(planeFaces, mesh, pm))
                             {
                                 i1 = i;
@@ -1255,9 +1255,9 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                     //fall 3
                     else if (!IsTriangleNotOnFaces(planeFaces, mesh, p))
                     {
-                        for (int i = i1 + 1; i < face.L.Length; i++)
+                        for (int i = i1 + 1; i < face.NodePositions.Length; i++)
                         {
-                            A.QS.TS _3Face = graph.et[face.L[(i + 1) % face.L.Length]];
+                            A.FaceGraph.GraphNode _3Face = graph.Nodes[face.NodePositions[(i + 1) % face.NodePositions.Length]];
                             if (!IsNodeOnFaces(planeFaces, mesh, _3Face))
                             {
                                 i1 = i;
@@ -1275,7 +1275,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                         FindFourthNode(plane, graph, p, mesh, tetraList);
                         if (p[4] != null)
                         {
-                            MacroTetraeder tetra = new MacroTetraeder(meshEle.SuperEleRef, p[1].M, p[2].M, p[3].M, p[4].M, true);
+                            MacroTetraeder tetra = new MacroTetraeder(meshEle.SuperEleRef, p[1].MeshIndex, p[2].MeshIndex, p[3].MeshIndex, p[4].MeshIndex, true);
                             newTetras.Add(tetra);
                         }
                     }
@@ -1287,22 +1287,22 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             }
             cutUpList.AddRange(tetraList);
         }
-        private static void FindFourthNode(A.QS graph, A.QS.TS[] p, MacroMesh mesh, List<MacroBaseEle> tetraList)
+        private static void FindFourthNode(A.FaceGraph graph, A.FaceGraph.GraphNode[] p, MacroMesh mesh, List<MacroBaseEle> tetraList)
         {
             if (p[4] == null)
             {
-                Plane toSearchPlane = new Plane(mesh.coords[p[1].M].coord, mesh.coords[p[2].M].coord, mesh.coords[p[3].M].coord);
+                Plane toSearchPlane = new Plane(mesh.coords[p[1].MeshIndex].coord, mesh.coords[p[2].MeshIndex].coord, mesh.coords[p[3].MeshIndex].coord);
                 for (int i = 1; i <= 3; i++)
                 {
-                    foreach (int l in p[i].xq)
+                    foreach (int l in p[i].Neighbours)
                     {
-                        int node = graph.et[l].M;
+                        int node = graph.Nodes[l].MeshIndex;
                         if (Math.Abs(toSearchPlane.GetDistance(mesh.coords[node].coord)) > 0.00001)
-                            if (!IsEdgeOfTetra(p[1].M, node, mesh, tetraList))
-                                if (!IsEdgeOfTetra(p[2].M, node, mesh, tetraList))
-                                    if (!IsEdgeOfTetra(p[3].M, node, mesh, tetraList))
+                            if (!IsEdgeOfTetra(p[1].MeshIndex, node, mesh, tetraList))
+                                if (!IsEdgeOfTetra(p[2].MeshIndex, node, mesh, tetraList))
+                                    if (!IsEdgeOfTetra(p[3].MeshIndex, node, mesh, tetraList))
                                     {
-                                        p[4] = graph.et[l];
+                                        p[4] = graph.Nodes[l];
                                         return;
                                     }
                     }
@@ -1315,48 +1315,48 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         /// in any existing tetrahedron, and form no side triangle already in one. The first match
         /// wins; p[4] stays null if none qualifies.
         /// </summary>
-        private void FindFourthNode(Plane plane, A.QS graph, A.QS.TS[] p, MacroMesh mesh, List<MacroBaseEle> tetraList)
+        private void FindFourthNode(Plane plane, A.FaceGraph graph, A.FaceGraph.GraphNode[] p, MacroMesh mesh, List<MacroBaseEle> tetraList)
         {
             if (p[4] == null)
             {
                 //try first to take a innernode if not possible - take an edgenode...
                 for (int i = 1; i <= 3; i++)
                 {
-                    foreach (int l in p[i].xq)
+                    foreach (int l in p[i].Neighbours)
                     {
-                        if (l != p[1].L && l != p[2].L && l != p[3].L)
+                        if (l != p[1].Position && l != p[2].Position && l != p[3].Position)
                         {
-                            int node = graph.et[l].M;
+                            int node = graph.Nodes[l].MeshIndex;
                             if (Math.Abs(plane.GetDistance(mesh.coords[node].coord)) > 0.00001)
-                                if (!IsEdgeOfTetra(p[1].M, node, mesh, tetraList))
-                                    if (!IsEdgeOfTetra(p[2].M, node, mesh, tetraList))
-                                        if (!IsEdgeOfTetra(p[3].M, node, mesh, tetraList))
+                                if (!IsEdgeOfTetra(p[1].MeshIndex, node, mesh, tetraList))
+                                    if (!IsEdgeOfTetra(p[2].MeshIndex, node, mesh, tetraList))
+                                        if (!IsEdgeOfTetra(p[3].MeshIndex, node, mesh, tetraList))
                                         {
-                                            A.QS.TS onode = graph.et[l];
+                                            A.FaceGraph.GraphNode onode = graph.Nodes[l];
                                             if (!IsTriangleInTetra(p[1], p[2], onode, mesh, tetraList))
                                                 if (!IsTriangleInTetra(p[2], p[3], onode, mesh, tetraList))
                                                     if (!IsTriangleInTetra(p[3], p[1], onode, mesh, tetraList))
                                                     {
-                                                        p[4] = graph.et[l];
+                                                        p[4] = graph.Nodes[l];
                                                         return;
                                                     }
                                         }
                         }
                     }
                 }
-                foreach (A.QS.TS node in graph.et)
+                foreach (A.FaceGraph.GraphNode node in graph.Nodes)
                 {
-                    if (p[1].M != node.M && p[2].M != node.M && p[3].M != node.M)
+                    if (p[1].MeshIndex != node.MeshIndex && p[2].MeshIndex != node.MeshIndex && p[3].MeshIndex != node.MeshIndex)
                     {
                         //teste, ob der Punkt im Wertebereich liegt???
-                        int outherIndex = node.M;
+                        int outherIndex = node.MeshIndex;
                         if (Math.Abs(plane.GetDistance(mesh.coords[outherIndex].coord)) > 0.00001)
                         {
-                            if (!IsEdgeOfTetra(p[1].M, outherIndex, mesh, tetraList))
+                            if (!IsEdgeOfTetra(p[1].MeshIndex, outherIndex, mesh, tetraList))
                             {
-                                if (!IsEdgeOfTetra(p[2].M, outherIndex, mesh, tetraList))
+                                if (!IsEdgeOfTetra(p[2].MeshIndex, outherIndex, mesh, tetraList))
                                 {
-                                    if (!IsEdgeOfTetra(p[3].M, outherIndex, mesh, tetraList))
+                                    if (!IsEdgeOfTetra(p[3].MeshIndex, outherIndex, mesh, tetraList))
                                     {
                                         if (!IsTriangleInTetra(p[1], p[2], node, mesh, tetraList))
                                         {
@@ -1452,7 +1452,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         /// <summary>
         /// Returns false as soon as one face holds all three triangle nodes.
         /// </summary>
-        private bool IsTriangleNotOnFaces(List<MacroSolidSurface> faces, MacroMesh mesh, A.QS.TS[] p)
+        private bool IsTriangleNotOnFaces(List<MacroSolidSurface> faces, MacroMesh mesh, A.FaceGraph.GraphNode[] p)
         {
             foreach (MacroSolidSurface _Face in faces)
             {
@@ -1466,19 +1466,19 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             }
             return true;
         }
-        private bool IsTriangleInTetra(A.QS.TS node1, A.QS.TS node2, A.QS.TS node3, MacroMesh mesh, List<MacroBaseEle> tetraList)
+        private bool IsTriangleInTetra(A.FaceGraph.GraphNode node1, A.FaceGraph.GraphNode node2, A.FaceGraph.GraphNode node3, MacroMesh mesh, List<MacroBaseEle> tetraList)
         {
             foreach (MacroTetraeder tet in tetraList)
             {
 
-                if (tet.CutsPlaneAtFaceRim(mesh.coords[node1.M].coord, mesh.coords[node2.M].coord, mesh.coords[node3.M].coord, mesh))
+                if (tet.CutsPlaneAtFaceRim(mesh.coords[node1.MeshIndex].coord, mesh.coords[node2.MeshIndex].coord, mesh.coords[node3.MeshIndex].coord, mesh))
                 {
                     return true;
                 }
             }
             return false;
         }
-        private bool IsTriangleNotTetraFace(A.QS.TS node1, A.QS.TS node2, A.QS.TS node3, MacroMesh mesh, List<MacroBaseEle> tetraList)
+        private bool IsTriangleNotTetraFace(A.FaceGraph.GraphNode node1, A.FaceGraph.GraphNode node2, A.FaceGraph.GraphNode node3, MacroMesh mesh, List<MacroBaseEle> tetraList)
         {
             foreach (MacroTetraeder tet in tetraList)
             {
@@ -1496,7 +1496,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             }
             return true;
         }
-        private bool IsNodeOnFaces(List<MacroSolidSurface> faces, MacroMesh mesh, A.QS.TS node)
+        private bool IsNodeOnFaces(List<MacroSolidSurface> faces, MacroMesh mesh, A.FaceGraph.GraphNode node)
         {
             foreach (MacroSolidSurface _Face in faces)
             {
@@ -1511,11 +1511,11 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
         /// Mesh nodes are matched to graph nodes through Inds.gv, not through the index in
         /// face.indexList.
         /// </summary>
-        private bool FaceContainsNode(MacroMesh mesh, MacroSolidSurface face, A.QS.TS node)
+        private bool FaceContainsNode(MacroMesh mesh, MacroSolidSurface face, A.FaceGraph.GraphNode node)
         {
             foreach (int i in face.indexList)
             {
-                if (mesh.coords[i].Inds.GlobalIndex == node.M)
+                if (mesh.coords[i].Inds.GlobalIndex == node.MeshIndex)
                     return true;
             }
             return false;

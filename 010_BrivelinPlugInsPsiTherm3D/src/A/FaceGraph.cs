@@ -6,108 +6,108 @@ using Brivelin.PlugIns.PsiTherm3D.Mesh;
 namespace A
 {
     /// <summary>
-    /// The face graph of a macro element that is cut up into tetrahedra: its nodes (et), each with
-    /// its neighbours along the face edges, and its faces (eu) by node position in et. With
-    /// checkEdges (eq) the nodes on a corner or border of the element are marked (xp).
+    /// The face graph of a macro element that is cut up into tetrahedra: its nodes (Nodes), each with
+    /// its neighbours along the face edges, and its faces (Faces) by node position in Nodes. With
+    /// checkEdges (CheckEdges) the nodes on a corner or border of the element are marked (OnEdge).
     /// </summary>
-    internal class QS
+    internal class FaceGraph
     {
         // the node types of MeshNode.type that lie on an edge of the element (MacroBaseEle's
         // NodeOnCorner and NodeOnBorder)
         private const int NodeOnEdge = 8 | 16;
 
         /// <summary>
-        /// A node of the graph: M is its index in the mesh's coords, L its own position in et, xq
-        /// the positions in et of its neighbours, xp whether it lies on a corner or border of the
+        /// A node of the graph: MeshIndex is its index in the mesh's coords, Position its own position in Nodes, Neighbours
+        /// the positions in Nodes of its neighbours, OnEdge whether it lies on a corner or border of the
         /// element.
         /// </summary>
-        internal class TS
+        internal class GraphNode
         {
-            public int M;
-            public int L;
-            public List<int> xq = new List<int>();
-            public bool xp;
+            public int MeshIndex;
+            public int Position;
+            public List<int> Neighbours = new List<int>();
+            public bool OnEdge;
         }
 
         /// <summary>
-        /// A face of the graph: xw the mesh face, L the positions in et of its nodes in face order.
+        /// A face of the graph: Face the mesh face, NodePositions the positions in Nodes of its nodes in face order.
         /// </summary>
-        internal class HS
+        internal class GraphFace
         {
-            public MacroSolidSurface xw;
-            public int[] L;
+            public MacroSolidSurface Face;
+            public int[] NodePositions;
         }
 
         private MacroMesh mesh;
         private Dictionary<int, int> positions = new Dictionary<int, int>();
 
-        public bool eq;
-        public List<TS> et = new List<TS>();
-        public List<HS> eu = new List<HS>();
+        public bool CheckEdges;
+        public List<GraphNode> Nodes = new List<GraphNode>();
+        public List<GraphFace> Faces = new List<GraphFace>();
 
-        public QS(MacroMesh mesh, bool checkEdges)
+        public FaceGraph(MacroMesh mesh, bool checkEdges)
         {
             this.mesh = mesh;
-            this.eq = checkEdges;
+            this.CheckEdges = checkEdges;
         }
 
         /// <summary>
         /// Adds a face; its nodes join the graph when they are new.
         /// </summary>
-        public void L(MacroSolidSurface face)
+        public void AddFace(MacroSolidSurface face)
         {
-            HS hs = new HS();
-            hs.xw = face;
-            hs.L = new int[face.indexList.Length];
+            GraphFace hs = new GraphFace();
+            hs.Face = face;
+            hs.NodePositions = new int[face.indexList.Length];
             for (int i = 0; i < face.indexList.Length; i++)
             {
                 int index = face.indexList[i];
                 int pos;
                 if (!positions.TryGetValue(index, out pos))
                 {
-                    TS node = new TS();
-                    node.M = index;
-                    pos = et.Count;
-                    node.L = pos;
-                    et.Add(node);
+                    GraphNode node = new GraphNode();
+                    node.MeshIndex = index;
+                    pos = Nodes.Count;
+                    node.Position = pos;
+                    Nodes.Add(node);
                     positions.Add(index, pos);
                 }
-                hs.L[i] = pos;
+                hs.NodePositions[i] = pos;
             }
-            eu.Add(hs);
+            Faces.Add(hs);
         }
 
         /// <summary>
         /// Drops the faces with fewer than three nodes: they span no triangle.
         /// </summary>
-        public void L()
+        public void DropDegenerateFaces()
         {
-            eu.RemoveAll(delegate (HS face) { return face.L.Length < 3; });
+            Faces.RemoveAll(delegate (GraphFace face) { return face.NodePositions.Length < 3; });
         }
 
         /// <summary>
-        /// Links each node to its neighbours along the face edges and, with eq, marks the nodes on
+        /// Links each node to its neighbours along the face edges and, with CheckEdges, marks the nodes on
         /// a corner or border of the element.
         /// </summary>
-        public void M()
+        public void LinkNodes()
         {
-            foreach (TS node in et)
+            foreach (GraphNode node in Nodes)
             {
-                node.xq.Clear();
-                node.xp = eq && (mesh.coords[node.M].type & NodeOnEdge) != 0;
+                node.Neighbours.Clear();
+                node.OnEdge = CheckEdges && (mesh.coords[node.MeshIndex].type & NodeOnEdge) != 0;
             }
-            foreach (HS face in eu)
+            foreach (GraphFace face in Faces)
             {
-                for (int i = 0; i < face.L.Length; i++)
+                for (int i = 0; i < face.NodePositions.Length; i++)
                 {
-                    int a = face.L[i];
-                    int b = face.L[(i + 1) % face.L.Length];
+                    int a = face.NodePositions[i];
+                    int b = face.NodePositions[(i + 1) % face.NodePositions.Length];
                     if (a == b)
                         continue;
-                    if (!et[a].xq.Contains(b))
-                        et[a].xq.Add(b);
-                    if (!et[b].xq.Contains(a))
-                        et[b].xq.Add(a);
+                    if (!Nodes[a].Neighbours.Contains(b))
+                        Nodes[a].Neighbours.Add(b);
+                    if (!Nodes[b].Neighbours.Contains(a))
+                        Nodes[b].Neighbours.Add(a);
                 }
             }
         }
@@ -116,14 +116,14 @@ namespace A
         /// The separate parts of the graph (faces joined through shared nodes), each a graph of
         /// its own; empty when the graph is one part.
         /// </summary>
-        public List<QS> aax()
+        public List<FaceGraph> SplitParts()
         {
-            List<QS> parts = new List<QS>();
-            int[] partOfNode = new int[et.Count];
+            List<FaceGraph> parts = new List<FaceGraph>();
+            int[] partOfNode = new int[Nodes.Count];
             for (int i = 0; i < partOfNode.Length; i++)
                 partOfNode[i] = -1;
             int partCount = 0;
-            for (int start = 0; start < et.Count; start++)
+            for (int start = 0; start < Nodes.Count; start++)
             {
                 if (partOfNode[start] >= 0)
                     continue;
@@ -132,7 +132,7 @@ namespace A
                 partOfNode[start] = partCount;
                 while (open.Count > 0)
                 {
-                    foreach (int next in et[open.Pop()].xq)
+                    foreach (int next in Nodes[open.Pop()].Neighbours)
                     {
                         if (partOfNode[next] < 0)
                         {
@@ -146,14 +146,14 @@ namespace A
             if (partCount < 2)
                 return parts;
             for (int p = 0; p < partCount; p++)
-                parts.Add(new QS(mesh, eq));
-            foreach (HS face in eu)
+                parts.Add(new FaceGraph(mesh, CheckEdges));
+            foreach (GraphFace face in Faces)
             {
-                if (face.L.Length > 0)
-                    parts[partOfNode[face.L[0]]].L(face.xw);
+                if (face.NodePositions.Length > 0)
+                    parts[partOfNode[face.NodePositions[0]]].AddFace(face.Face);
             }
-            foreach (QS part in parts)
-                part.M();
+            foreach (FaceGraph part in parts)
+                part.LinkNodes();
             return parts;
         }
 
@@ -161,7 +161,7 @@ namespace A
         /// Whether the faces fail to close: some edge is not shared by exactly two faces, or, with
         /// checkEdges, two faces run along it in the same direction.
         /// </summary>
-        public static bool L(MacroMesh mesh, List<MacroSolidSurface> faces, bool checkEdges)
+        public static bool FailsToClose(MacroMesh mesh, List<MacroSolidSurface> faces, bool checkEdges)
         {
             Dictionary<long, int> directed = new Dictionary<long, int>();
             foreach (MacroSolidSurface face in faces)
