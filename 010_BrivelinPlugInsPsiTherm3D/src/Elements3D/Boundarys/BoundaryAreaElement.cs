@@ -513,7 +513,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 				try
 				{
 					ISceneNode node = base.GetVisualizationObject();
-					PLL.L((BConstructionalElement)this, (ISceneNode)this.visualizationObject);
+					SceneDrawing.L((BConstructionalElement)this, (ISceneNode)this.visualizationObject);
 					return this.visualizationObject;
 				}
 				catch
@@ -522,7 +522,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 			}
 			ISceneNode newNode = base.GetVisualizationObject();
 			// A still valid cached node is reused instead of being recoloured.
-			if (PLL.acq((BConstructionalElement)this, this.visualizationObject))
+			if (SceneDrawing.TryDrawWireframe((BConstructionalElement)this, this.visualizationObject))
 			{
 				return this.visualizationObject;
 			}
@@ -539,7 +539,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 					material.BaseTexture = null;
 
 					// The visible node is tinted with the boundary colour and a black outline.
-					PLL.L(this, this.visualizationObject, props.BoundColor, Color.Black, 1f, 0d);
+					SceneDrawing.L(this, this.visualizationObject, props.BoundColor, Color.Black, 1f, 0d);
 				}
 			}
 			return this.visualizationObject;

@@ -589,7 +589,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
                 try
                 {
                     ISceneNode baseNode = base.GetVisualizationObject();
-                    PLL.L(this, visualizationObject);
+                    SceneDrawing.L(this, visualizationObject);
                     return visualizationObject;
                 }
                 catch { }
@@ -597,7 +597,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
             base.GetVisualizationObject();
             // When the element's own properties drive the display, the boundary color is not
             // applied.
-            if ((PLL.acq(this, visualizationObject)))
+            if ((SceneDrawing.TryDrawWireframe(this, visualizationObject)))
             {
                 // Eigenschaftsbehandlung
                 return visualizationObject;
@@ -616,7 +616,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
                     faceMaterial.DiffuseIntensity = 0.9;
                     faceMaterial.SpecularIntensity = 0;
                     faceMaterial.BaseTexture = null;
-                    PLL.L(this, visualizationObject, boundProps.BoundColor, 0.75);
+                    SceneDrawing.L(this, visualizationObject, boundProps.BoundColor, 0.75);
                 }
             }
             return visualizationObject;

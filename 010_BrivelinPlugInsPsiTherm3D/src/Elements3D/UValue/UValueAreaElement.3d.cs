@@ -450,7 +450,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue
                 try
                 {
                     base.GetVisualizationObject();
-                    PLL.L(this, visualizationObject);
+                    SceneDrawing.L(this, visualizationObject);
                     return visualizationObject;
                 }
                 catch
@@ -461,7 +461,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue
             var r = base.GetVisualizationObject();
             // An overridden visualization is returned as is so the U-value colour does not replace
             // the override.
-            if (PLL.acq(this, visualizationObject))
+            if (SceneDrawing.TryDrawWireframe(this, visualizationObject))
             {
                 return visualizationObject;
             }
@@ -486,7 +486,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue
                         mat.DiffuseIntensity = 1;
                         mat.SpecularIntensity = 0;
                         mat.BaseTexture = null;
-                        PLL.L(this, visualizationObject, color, System.Drawing.Color.Black, 1f, 0);
+                        SceneDrawing.L(this, visualizationObject, color, System.Drawing.Color.Black, 1f, 0);
                     }
                 }
             }

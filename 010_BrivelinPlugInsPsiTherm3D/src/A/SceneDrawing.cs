@@ -25,9 +25,9 @@ namespace A
     using System.Drawing;
 
 
-    internal class PLL
+    internal class SceneDrawing
     {
-        public PLL()
+        public SceneDrawing()
         {
         }
 
@@ -35,7 +35,7 @@ namespace A
 
         internal static void L(ISceneNode parentNode, Solid solid, Color color, float width, bool stayOnTop)
         {
-            PLL.L(parentNode, solid, new Color4(color), width, stayOnTop);
+            SceneDrawing.L(parentNode, solid, new Color4(color), width, stayOnTop);
         }
 
         /// <summary>
@@ -128,14 +128,14 @@ namespace A
 
                         if (!(node2 == null))
                         {
-                            // Existing lines are cleared first because PLL.L for a solid only
+                            // Existing lines are cleared first because SceneDrawing.L for a solid only
                             // appends, and a repeated call would otherwise stack duplicate
                             // outlines.
                             node2.Lines3D.Clear();
 
                             if (j < element.Solids.Count)
                             {
-                                PLL.L(node2, element.Solids[j], Color.FromArgb(255, 0, 0), 2f, false);
+                                SceneDrawing.L(node2, element.Solids[j], Color.FromArgb(255, 0, 0), 2f, false);
                             }
                         }
                     }
@@ -174,7 +174,7 @@ namespace A
 
                                 if (i < element.Solids.Count)
                                 {
-                                    PLL.L(node4, element.Solids[i], Color.Red, 2f, false);
+                                    SceneDrawing.L(node4, element.Solids[i], Color.Red, 2f, false);
                                 }
                             }
                         }
@@ -191,7 +191,7 @@ namespace A
 
                                 if (i < element.Solids.Count)
                                 {
-                                    PLL.L(node5, element.Solids[i], Color.Black, 2f, false);
+                                    SceneDrawing.L(node5, element.Solids[i], Color.Black, 2f, false);
                                 }
                             }
                         }
@@ -208,7 +208,7 @@ namespace A
         /// red outlines of all solids straight onto sceneNode. It returns true only when it did
         /// this, and false for any other element or on an exception.
         /// </summary>
-        internal static bool acq(BConstructionalElement element, ISceneNode sceneNode)
+        internal static bool TryDrawWireframe(BConstructionalElement element, ISceneNode sceneNode)
         {
             try
             {
@@ -226,7 +226,7 @@ namespace A
 
                         for (int i = 0; i < element.Solids.Count; i++)
                         {
-                            PLL.L(node1, element.Solids[i], Color.Red, 2f, false);
+                            SceneDrawing.L(node1, element.Solids[i], Color.Red, 2f, false);
                         }
 
                         return true;
@@ -242,14 +242,14 @@ namespace A
         }
         /// <summary>
         /// Sets the outline and transparency of an element from the detail's representation mode.
-        /// Wireframe elements are handled by acq and return early. If there is no current detail or
+        /// Wireframe elements are handled by TryDrawWireframe and return early. If there is no current detail or
         /// it has no properties, nothing changes.
         /// </summary>
         internal static void L(BConstructionalElement element, SuperElement3DProperties superProps, ISceneNode sceneNode)
         {
             try
             {
-                if (PLL.acq(element, sceneNode))
+                if (SceneDrawing.TryDrawWireframe(element, sceneNode))
                 {
                     return;
                 }
@@ -271,13 +271,13 @@ namespace A
                             {
                                 case eDrawingElementRepresentationMode.replacementRepresentation:
                                     {
-                                        PLL.L(element, sceneNode, Color.Black, 0.8);
+                                        SceneDrawing.L(element, sceneNode, Color.Black, 0.8);
                                     }
                                     break;
 
                                 default:
                                     {
-                                        PLL.L(element, sceneNode, Color.Black, 1.0);
+                                        SceneDrawing.L(element, sceneNode, Color.Black, 1.0);
                                     }
                                     break;
                             }
@@ -291,7 +291,7 @@ namespace A
                                 case eDrawingElementRepresentationMode.boundarys:
                                 case eDrawingElementRepresentationMode.adiabat:
                                     {
-                                        PLL.L(element, sceneNode, Color.Black, 1.0);
+                                        SceneDrawing.L(element, sceneNode, Color.Black, 1.0);
                                     }
                                     break;
 
@@ -302,11 +302,11 @@ namespace A
                                         // further into the background.
                                         if (!detailProps.DrawUValueAreaElements)
                                         {
-                                            PLL.L(element, sceneNode, Color.Black);
+                                            SceneDrawing.L(element, sceneNode, Color.Black);
                                         }
                                         else
                                         {
-                                            PLL.L(element, sceneNode, Color.Black, 0.85);
+                                            SceneDrawing.L(element, sceneNode, Color.Black, 0.85);
                                         }
                                     }
                                     break;
@@ -317,7 +317,7 @@ namespace A
                                         // elements become opaque and have their outlines removed.
                                         if (superProps.IsHole)
                                         {
-                                            PLL.L(element, sceneNode, Color.Black);
+                                            SceneDrawing.L(element, sceneNode, Color.Black);
                                         }
                                         else
                                         {
@@ -543,7 +543,7 @@ namespace A
                             // node.
                             if (!boundFaces)
                             {
-                                ISceneNode node5 = PLL.L(superElement3D2, element.VisualizationMaterials);
+                                ISceneNode node5 = SceneDrawing.L(superElement3D2, element.VisualizationMaterials);
 
                                 if (node5 != null)
                                 {
@@ -682,11 +682,11 @@ namespace A
         /// </summary>
         internal static void L(BConstructionalElement element, ISceneNode sceneNode, Color color)
         {
-            PLL.L(element, sceneNode, color, 0.5);
+            SceneDrawing.L(element, sceneNode, color, 0.5);
         }
         internal static void L(BConstructionalElement element, ISceneNode sceneNode, Color color, double transparency)
         {
-            PLL.L(element, sceneNode, color, color, 1f, transparency);
+            SceneDrawing.L(element, sceneNode, color, color, 1f, transparency);
         }
         /// <summary>
         /// Makes sure there is at least one child, then gives every child the requested
@@ -719,7 +719,7 @@ namespace A
                         {
                             if (i < element.Solids.Count)
                             {
-                                PLL.L(node2, element.Solids[i], lineColor, width, false);
+                                SceneDrawing.L(node2, element.Solids[i], lineColor, width, false);
                             }
                         }
                         catch
@@ -743,7 +743,7 @@ namespace A
 
             for (int i = 0; i < element.Solids.Count; i++)
             {
-                PLL.L(node, element.Solids[i], color, width, stayOnTop);
+                SceneDrawing.L(node, element.Solids[i], color, width, stayOnTop);
             }
 
         }
@@ -1168,7 +1168,7 @@ namespace A
 
                 BConstructionalElement bConstructionalElement = superElement as BConstructionalElement;
 
-                Plot2DElement plot2DElement = PLL.L(viewMan);
+                Plot2DElement plot2DElement = SceneDrawing.L(viewMan);
 
                 if (plot2DElement != null)
                 {
