@@ -550,7 +550,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 if (dlg.ShowDialog() == DialogResult.OK)
                 {
                     PsiDetail3DProperties cProp = psiDet.DetailProps;
-                    HLL uValueList = dlg.L;
+                    ChiValueData uValueList = dlg.Data;
                     if (uValueList != null)
                     {
                         // The stored U-value list is rebuilt from the dialog, keeping only rows

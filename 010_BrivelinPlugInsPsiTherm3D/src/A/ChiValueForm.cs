@@ -13,9 +13,9 @@ namespace A {
     /// Three-page wizard form. The page position lives in pageIndex, not in the tab control; tab
     /// clicks update the page being left and then set pageIndex to the selected tab.
     /// </summary>
-    class ChiValueForm : Form, ALL {
+    class ChiValueForm : Form, IChiValueForm {
 
-        HLL vh;
+        ChiValueData vh;
         int pageIndex;
 
         IContainer components;
@@ -37,15 +37,15 @@ namespace A {
         }
 
         /// <summary>
-        /// HLL is built before InitializeComponent, so it exists before any page layout runs. The
+        /// ChiValueData is built before InitializeComponent, so it exists before any page layout runs. The
         /// parameterless constructor leaves vh null.
         /// </summary>
         public ChiValueForm(PsiDetail3DElement element) {
-            vh = new HLL(element);
+            vh = new ChiValueData(element);
             InitializeComponent();
         }
 
-        public HLL L {
+        public ChiValueData Data {
             get { return vh; }
         }
 

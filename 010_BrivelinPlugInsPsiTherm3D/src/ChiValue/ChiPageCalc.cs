@@ -70,7 +70,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
                 // Re-entrancy guard: setting label text can raise events that call back here, so a
                 // nested call returns at once.
                 if (m_boolUpdating) return;
-                HLL chi = HLL.GetHLLFromControl(this);
+                ChiValueData chi = ChiValueData.GetFromControl(this);
 
                 if (chi == null)
                 {

@@ -14,7 +14,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
 		/// </summary>
 		bool m_InDialogDataCatching = false;
 		string m_sPageCaption = "";
-		HLL m_LoadedHll = null;
+		ChiValueData m_LoadedData = null;
 
 		#region Desinger items
 
@@ -48,16 +48,16 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
 
 		private void OnGroupBox_Layout(object sender, LayoutEventArgs e)
 		{
-			HLL hll = HLL.GetHLLFromControl(this);
+			ChiValueData hll = ChiValueData.GetFromControl(this);
 
 			if (hll != null)
 			{
 				// Only load from the calculation once per calculation, so later layout passes
 				// keep rows the user is editing or has deleted.
-				if (hll != m_LoadedHll)
+				if (hll != m_LoadedData)
 				{
 					chiPsiValueTableCtrl1.PsiList.CopyValuesFrom(hll.PsiValues);
-					m_LoadedHll = hll;
+					m_LoadedData = hll;
 				}
 
 				chiPsiValueTableCtrl1.UpdateContent();
@@ -77,7 +77,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
 					return;
 				}
 
-				HLL hll = HLL.GetHLLFromControl(this);
+				ChiValueData hll = ChiValueData.GetFromControl(this);
 
 				if (hll == null)
 				{

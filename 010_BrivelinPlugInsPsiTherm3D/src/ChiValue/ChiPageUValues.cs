@@ -14,7 +14,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
 		/// </summary>
 		bool m_InDialogDataCatching = false;
 		string m_sPageCaption = "";
-		HLL m_CopiedFromHLL = null;
+		ChiValueData m_CopiedFromData = null;
 
 		#region Desinger items
 
@@ -47,15 +47,15 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
 		/// </summary>
 		private void OnGroupBox_Layout(object sender, LayoutEventArgs e)
 		{
-			HLL hll = HLL.GetHLLFromControl(this);
+			ChiValueData hll = ChiValueData.GetFromControl(this);
 
 			if (hll != null)
 			{
 				// Entries are copied in only once per calculation, e.g. when the table is still empty.
-				if (!Object.ReferenceEquals(hll, m_CopiedFromHLL))
+				if (!Object.ReferenceEquals(hll, m_CopiedFromData))
 				{
 					chiUValueTableCtrl1.UList.CopyValuesFrom(hll.UValues);
-					m_CopiedFromHLL = hll;
+					m_CopiedFromData = hll;
 				}
 
 				chiUValueTableCtrl1.UpdateContent();
@@ -75,7 +75,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
 					return;
 				}
 
-				HLL hll = HLL.GetHLLFromControl(this);
+				ChiValueData hll = ChiValueData.GetFromControl(this);
 
 				if (hll == null)
 				{

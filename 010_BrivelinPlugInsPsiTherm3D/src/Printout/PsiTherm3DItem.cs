@@ -380,7 +380,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Printout {
                 // U-Values
                 // ******************
 
-                ChiValue.HLL chiList = new ChiValue.HLL(detail);
+                ChiValue.ChiValueData chiList = new ChiValue.ChiValueData(detail);
 
                 // clear list, no sort
                 uValueList.Clear();

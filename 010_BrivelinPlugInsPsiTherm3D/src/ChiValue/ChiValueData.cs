@@ -9,13 +9,13 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
     /// edit (a page copies them in when they hold more rows than its table, and writes its table
     /// back).
     /// </summary>
-    internal class HLL
+    internal class ChiValueData
     {
         private readonly PsiDetail3DElement detail;
         private readonly UValueList uValues = new UValueList();
         private readonly PsiValueList psiValues = new PsiValueList();
 
-        public HLL(PsiDetail3DElement detail)
+        public ChiValueData(PsiDetail3DElement detail)
         {
             this.detail = detail;
             // The wizard starts from the rows stored with the detail.
@@ -44,13 +44,13 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
         /// <summary>
         /// The wizard data of the form the control is on, null when it is on no wizard form.
         /// </summary>
-        public static HLL GetHLLFromControl(Control control)
+        public static ChiValueData GetFromControl(Control control)
         {
             for (Control c = control; c != null; c = c.Parent)
             {
-                ALL form = c as ALL;
+                IChiValueForm form = c as IChiValueForm;
                 if (form != null)
-                    return form.L;
+                    return form.Data;
             }
             return null;
         }
