@@ -62,7 +62,7 @@ namespace A
             get { return OriginalPolygon != null; }
         }
 
-        public void L(Matrix4 matrix)
+        public void Transform(Matrix4 matrix)
         {
             foreach (Poly2Ex polygon in Polygons)
             {
@@ -80,7 +80,7 @@ namespace A
         /// triangulation; the triangles whose centre lies in the zone are its elements. Nodes are
         /// the mesh's nodes, so zones that share a border share its nodes.
         /// </summary>
-        public void L(List<MeshElement> elements)
+        public void Triangulate(List<MeshElement> elements)
         {
             Elements.Clear();
             Nodes.Clear();
@@ -131,7 +131,7 @@ namespace A
                     int idx = order[k];
                     if (nodes[idx] == null)
                     {
-                        nodes[idx] = L(points[idx]);
+                        nodes[idx] = GetNode(points[idx]);
                         if (onRing[idx])
                         {
                             nodes[idx].Zone = this;
@@ -147,11 +147,11 @@ namespace A
                 Elements.Add(element);
                 elements.Add(element);
             }
-            T();
+            RebuildBorder();
         }
 
         /// <summary>The node of the mesh at point (a new one where there is none), a node of this zone.</summary>
-        public MeshNode L(Vector2 point)
+        public MeshNode GetNode(Vector2 point)
         {
             MeshNode node = new MeshNode(point.x, point.y);
             if (OwnerMesh != null)
@@ -166,13 +166,13 @@ namespace A
         }
 
         /// <summary>Marks the cell (u, v) of the zone's grid of element size as taken.</summary>
-        public void L(int indexU, int indexV)
+        public void MarkCell(int indexU, int indexV)
         {
-            cells.Add(apu(indexU, indexV));
+            cells.Add(CellIndex(indexU, indexV));
         }
 
         /// <summary>The number of cells of element size along the axis (0: x, 1: y) of the zone's box.</summary>
-        public int M(int axis)
+        public int CellCount(int axis)
         {
             BBox2 box = Box();
             if (box == null || Size < Mesh2D.mc_min_eele)
@@ -183,16 +183,16 @@ namespace A
             return Math.Max(1, (int)Math.Ceiling(extent / Size - 1e-09));
         }
 
-        public int apu(int indexU, int indexV)
+        public int CellIndex(int indexU, int indexV)
         {
-            return indexU * M(1) + indexV;
+            return indexU * CellCount(1) + indexV;
         }
 
         /// <summary>
         /// The border edges and nodes of the zone's elements, found again; edges running the other
         /// way between the same nodes inside the zone are linked as twins.
         /// </summary>
-        public void T()
+        public void RebuildBorder()
         {
             BorderEdges.Clear();
             Nodes.Clear();
@@ -230,7 +230,7 @@ namespace A
         /// Bisects the elements whose longest edge is more than twice the element size (with their
         /// neighbours across it, so the mesh stays joined), at most five times.
         /// </summary>
-        public void H()
+        public void BisectLongElements()
         {
             if (Size < Mesh2D.mc_min_eele)
             {
@@ -277,7 +277,7 @@ namespace A
                     }
                 }
             }
-            T();
+            RebuildBorder();
         }
 
         /// <summary>
@@ -285,12 +285,12 @@ namespace A
         /// of its neighbours where no element of it turns over, up to the given number of passes or
         /// until no node moves more than tolerance times the element size.
         /// </summary>
-        public void M(int passes, double tolerance)
+        public void Smooth(int passes, double tolerance)
         {
             Dictionary<MeshNode, List<MeshElement>> around = new Dictionary<MeshNode, List<MeshElement>>();
             Dictionary<MeshNode, List<MeshNode>> neighbours = new Dictionary<MeshNode, List<MeshNode>>();
             HashSet<MeshNode> border = new HashSet<MeshNode>();
-            T();
+            RebuildBorder();
             foreach (MeshEdge edge in BorderEdges)
             {
                 border.Add(edge.Start);
@@ -357,7 +357,7 @@ namespace A
         }
 
         /// <summary>The point lies on a contour of the zone.</summary>
-        public bool apv(Vector2 point)
+        public bool IsOnContour(Vector2 point)
         {
             foreach (Poly2Ex polygon in Polygons)
             {
@@ -377,7 +377,7 @@ namespace A
         }
 
         /// <summary>The point is a corner of the zone (it keeps its place when borders are joined).</summary>
-        public bool H(Vector2 point)
+        public bool IsZoneCorner(Vector2 point)
         {
             return IsCorner(Polygons, point);
         }
@@ -388,7 +388,7 @@ namespace A
         }
 
         /// <summary>The point is a corner of the module part's symbol polygon (of the zone where it has none).</summary>
-        public bool T(Vector2 point)
+        public bool IsSymbolCorner(Vector2 point)
         {
             if (OriginalPolygon == null)
             {

@@ -390,7 +390,7 @@ namespace A
 			if (indexU >= 0 && indexV >= 0)
 			{
 				MeshZone mesh = this.Owner as MeshZone;
-				if (mesh == null || (indexU < mesh.M(0) && indexV < mesh.M(1)))
+				if (mesh == null || (indexU < mesh.CellCount(0) && indexV < mesh.CellCount(1)))
 				{
 					this.IndexU = indexU;
 					this.IndexV = indexV;
@@ -407,7 +407,7 @@ namespace A
 			if (indexU >= 0 && indexV >= 0)
 			{
 				MeshZone mesh = this.Owner as MeshZone;
-				if (mesh == null || (indexU < mesh.M(0) && indexV < mesh.M(1)))
+				if (mesh == null || (indexU < mesh.CellCount(0) && indexV < mesh.CellCount(1)))
 				{
 					this.IndexU = indexU;
 					this.IndexV = indexV;
@@ -416,7 +416,7 @@ namespace A
 						MeshZone ownerMesh = this.Owner as MeshZone;
 						if (ownerMesh != null)
 						{
-							ownerMesh.L(indexU, indexV);
+							ownerMesh.MarkCell(indexU, indexV);
 						}
 					}
 				}
@@ -569,7 +569,7 @@ namespace A
 
 		public int GetIndex()
 		{
-			return (this.Owner as MeshZone).apu(this.IndexU, this.IndexV);
+			return (this.Owner as MeshZone).CellIndex(this.IndexU, this.IndexV);
 		}
 
 		/// <summary>
@@ -1273,7 +1273,7 @@ namespace A
 						}
 						else
 						{
-							result = (this.Owner as MeshZone).L(point);
+							result = (this.Owner as MeshZone).GetNode(point);
 						}
 					}
 				}

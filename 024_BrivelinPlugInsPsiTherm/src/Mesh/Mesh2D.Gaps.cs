@@ -104,7 +104,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                 Vector2 middle = new Vector2((from.x + to.x) / 2, (from.y + to.y) / 2);
                                 foreach (MeshZone other in Modules)
                                 {
-                                    if (!ReferenceEquals(other, m) && other.apv(middle))
+                                    if (!ReferenceEquals(other, m) && other.IsOnContour(middle))
                                     {
                                         h = Math.Min(h, other.Size);
                                     }

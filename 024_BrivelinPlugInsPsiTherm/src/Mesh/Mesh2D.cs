@@ -249,7 +249,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     foreach (var mod in Modules)
                     {
                         mod.ZoneProperties.FixElements.Clear();
-                        mod.L(zoom);
+                        mod.Transform(zoom);
 
                     }
                 }
@@ -289,7 +289,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                             Matrix4 zoom = Matrix4.Scaling(dZoomFactor, dZoomFactor, 1.0);
                             foreach (MeshZone net2d in Modules)
                             {
-                                net2d.L(zoom);
+                                net2d.Transform(zoom);
                                 net2d.ZoneProperties.IsModule = true;
                                 if (bZoom)
                                 {
@@ -317,7 +317,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 SendMeshInfo(TF.L(31940), Modules.Count);
                 foreach (MeshZone m in mmul)
                 {
-                    m.L(Elements);
+                    m.Triangulate(Elements);
                 }
                 if (isModule)
                     SendMeshInfo(TF.L(31975), TF.L(32000) + Resources.Strings.meshCoordsTogether, TF.L(32009));
@@ -501,7 +501,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     Matrix4 zoom = Matrix4.Scaling(1.0 / dZoomFactor, 1.0 / dZoomFactor, 1.0);
                     foreach (MeshZone net2d in Modules)
                     {
-                        net2d.L(zoom);
+                        net2d.Transform(zoom);
                     }
 
                     /// jeden Knoten nur einmal transformieren
@@ -634,7 +634,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         {
             foreach (MeshZone m in Modules)
             {
-                m.T();
+                m.RebuildBorder();
             }
         }
 
@@ -811,13 +811,13 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                     {
                                         Vector2 vOther = otherEdge.End.ToVector2();
                                         Vector2 vOwn = edge.Start.ToVector2();
-                                        if (module.apv(vOther) && other.apv(vOwn))
+                                        if (module.IsOnContour(vOther) && other.IsOnContour(vOwn))
                                         {
-                                            if (!other.H(vOther))
+                                            if (!other.IsZoneCorner(vOther))
                                             {
                                                 MergeNodes(edge, edge.Start, otherEdge, otherEdge.End);
                                             }
-                                            else if (!module.H(vOwn))
+                                            else if (!module.IsZoneCorner(vOwn))
                                             {
                                                 MergeNodes(otherEdge, otherEdge.End, edge, edge.Start);
                                             }
@@ -827,13 +827,13 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                     {
                                         Vector2 vOwn = edge.Start.ToVector2();
                                         Vector2 vOther = otherEdge.End.ToVector2();
-                                        if (other.apv(vOwn) && module.apv(vOther))
+                                        if (other.IsOnContour(vOwn) && module.IsOnContour(vOther))
                                         {
-                                            if (!module.H(vOwn))
+                                            if (!module.IsZoneCorner(vOwn))
                                             {
                                                 MergeNodes(otherEdge, otherEdge.End, edge, edge.Start);
                                             }
-                                            else if (!other.H(vOther))
+                                            else if (!other.IsZoneCorner(vOther))
                                             {
                                                 MergeNodes(edge, edge.Start, otherEdge, otherEdge.End);
                                             }
@@ -919,7 +919,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                     if (otherEdge.Length < edge.Length + mc_eps_lin)
                                     {
                                         Vector2 vOther = otherEdge.End.ToVector2();
-                                        if (module.apv(vOther) && other.apv(edge.Start.ToVector2()))
+                                        if (module.IsOnContour(vOther) && other.IsOnContour(edge.Start.ToVector2()))
                                         {
                                             if (!other.P(vOther))
                                             {
@@ -944,7 +944,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                     else
                                     {
                                         Vector2 vOwn = edge.Start.ToVector2();
-                                        if (other.apv(vOwn) && module.apv(otherEdge.End.ToVector2()))
+                                        if (other.IsOnContour(vOwn) && module.IsOnContour(otherEdge.End.ToVector2()))
                                         {
                                             if (!module.P(vOwn))
                                             {
@@ -1044,9 +1044,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                     if (otherEdge.Length < edge.Length + mc_eps_lin)
                                     {
                                         Vector2 vOther = otherEdge.End.ToVector2();
-                                        if (module.apv(vOther) && other.apv(edge.Start.ToVector2()))
+                                        if (module.IsOnContour(vOther) && other.IsOnContour(edge.Start.ToVector2()))
                                         {
-                                            if (!other.T(vOther))
+                                            if (!other.IsSymbolCorner(vOther))
                                             {
                                                 otherEdge.End.MoveTo(edge.Start);
                                                 otherEdge.UpdateLength();
@@ -1069,9 +1069,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                     else
                                     {
                                         Vector2 vOwn = edge.Start.ToVector2();
-                                        if (other.apv(vOwn) && module.apv(otherEdge.End.ToVector2()))
+                                        if (other.IsOnContour(vOwn) && module.IsOnContour(otherEdge.End.ToVector2()))
                                         {
-                                            if (!module.T(vOwn))
+                                            if (!module.IsSymbolCorner(vOwn))
                                             {
                                                 edge.Start.MoveTo(otherEdge.End);
                                                 edge.UpdateLength();
@@ -1171,7 +1171,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                 {
                                     Vector2 vOwn = edge.Start.ToVector2();
                                     Vector2 vOther = otherEdge.End.ToVector2();
-                                    if (module.apv(vOwn) && other.apv(vOther) && !module.T(vOwn))
+                                    if (module.IsOnContour(vOwn) && other.IsOnContour(vOther) && !module.IsSymbolCorner(vOwn))
                                     {
                                         edge.Start.MoveTo(otherEdge.End);
                                         edge.UpdateLength();
@@ -1208,9 +1208,9 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                 {
                                     Vector2 vOwn = edge.End.ToVector2();
                                     Vector2 vOther = otherEdge.Start.ToVector2();
-                                    if (module.apv(vOwn) && other.apv(vOther))
+                                    if (module.IsOnContour(vOwn) && other.IsOnContour(vOther))
                                     {
-                                        if (!module.T(vOwn))
+                                        if (!module.IsSymbolCorner(vOwn))
                                         {
                                             edge.End.MoveTo(otherEdge.Start);
                                             edge.UpdateLength();
@@ -1808,11 +1808,11 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 }
                 foreach (MeshZone m in Modules)
                 {
-                    m.H();
+                    m.BisectLongElements();
                 }
                 foreach (MeshZone m in Modules)
                 {
-                    m.M(8, 0.001);
+                    m.Smooth(8, 0.001);
                 }
                 SendMeshInfo(TF.L(32534), null);
                 return true;
