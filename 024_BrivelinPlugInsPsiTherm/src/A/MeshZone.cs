@@ -156,7 +156,7 @@ namespace A
             MeshNode node = new MeshNode(point.x, point.y);
             if (OwnerMesh != null)
             {
-                node = OwnerMesh.H(node);
+                node = OwnerMesh.GetOrAddNode(node);
             }
             if (!Nodes.Contains(node))
             {

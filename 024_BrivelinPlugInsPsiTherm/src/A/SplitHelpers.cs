@@ -881,7 +881,7 @@ namespace A
 				}
 				else
 				{
-					result = mesh.OwnerMesh.H(new MeshNode(x, y));
+					result = mesh.OwnerMesh.GetOrAddNode(new MeshNode(x, y));
 				}
 			}
 			return result;

@@ -18,7 +18,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// parts no longer than the smaller element size of the zones on it. Zones that share a
         /// border thus get the same points on it.
         /// </summary>
-        protected void O()
+        protected void PrepareZones()
         {
             BBox2 all = null;
             foreach (MeshZone m in Modules)
@@ -130,7 +130,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// without being the same edge (a node of the neighbour inside the edge): each with those
         /// edges, where one end of the first lies inside the edge.
         /// </summary>
-        private List<BorderEdgeSplit> api(List<MeshEdge> bordNodes)
+        private List<BorderEdgeSplit> FindSplitBorderEdges(List<MeshEdge> bordNodes)
         {
             List<BorderEdgeSplit> lines = new List<BorderEdgeSplit>();
             foreach (MeshEdge edge in bordNodes)
@@ -166,7 +166,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// fewer than maxCountEleAtLine times); with withTransform their longest edges are bisected
         /// (with the neighbours across them) and the mesh is linked again.
         /// </summary>
-        private int H(List<MeshElement> elements, bool withTransform, double limit, int maxCountEleAtLine)
+        private int GetInfoTriangles(List<MeshElement> elements, bool withTransform, double limit, int maxCountEleAtLine)
         {
             List<MeshEdge> longest = GetLongestEdges(elements, limit, maxCountEleAtLine);
             if (withTransform && longest.Count > 0)
@@ -184,19 +184,13 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             return longest.Count;
         }
 
-        /// <summary>The mesh's node at the place of node (node itself, numbered, where there is none).</summary>
-        internal MeshNode H(MeshNode node)
-        {
-            return GetOrAddNode(node);
-        }
-
         /// <summary>
         /// Hands the mesh on to 015's FEM solver: the nodes, one material a zone (its conductivity,
         /// x and y where it is orthotropic), the elements as triangles and the border edges with the
         /// boundary lines of the calculation (Boundaries for the psi value, SubBoundaries for the f
         /// value; edges on none are adiabatic).
         /// </summary>
-        private HeatConduction2D T(SolverValue detail, bool lettering, out List<MeshEdge> borderNodes)
+        private HeatConduction2D CreateHeatConduction(SolverValue detail, bool lettering, out List<MeshEdge> borderNodes)
         {
             borderNodes = new List<MeshEdge>();
             AssignElementsToModules();

@@ -301,7 +301,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                         }
                     }
                 }
-                O();
+                PrepareZones();
 
                 /// copy module
                 List<MeshZone> mmul;
@@ -1283,7 +1283,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
             SortByLengthDescending(bordNodes);
 
             /// build extralines for each element and the records
-            ExtraLine = api(bordNodes);
+            ExtraLine = FindSplitBorderEdges(bordNodes);
         }
 
         private List<MeshEdge> GetBorderElementsList()
@@ -1514,7 +1514,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// <returns>Count of wrong elements</returns>
         public int GetInfoTriangles(bool withTransform, double limitPoteleke, int maxCountEleAtLine )
         {
-            return H( this.Elements, withTransform, limitPoteleke, maxCountEleAtLine );
+            return GetInfoTriangles( this.Elements, withTransform, limitPoteleke, maxCountEleAtLine );
         }
 
         /// <summary>
@@ -1919,7 +1919,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         public virtual HeatConduction2D CreateHeatConduction(SolverValue detail)
         {
             List<MeshEdge> borderNodes = null;
-            return T(detail, true, out borderNodes);
+            return CreateHeatConduction(detail, true, out borderNodes);
         }
 
         /// <summary>
