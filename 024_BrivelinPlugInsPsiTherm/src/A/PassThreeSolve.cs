@@ -757,35 +757,35 @@ class GridCollectorBase : ConductionTask {
         return false;
       }
 		
-      H(ProgID.L(32824));
-      H("GlobalMethVoll", "MStartAnalyse");
-      H(ProgID.L(32824));
+      WriteMessage(ProgID.L(32824));
+      WriteMessage("GlobalMethVoll", "MStartAnalyse");
+      WriteMessage(ProgID.L(32824));
 
 			int globalPos = 0;
 			foreach (MaterialInfoStore t in MaterialInfos) {
 				t.FindCells();
 				globalPos += t.CellList.Count;
 			}
-      H(ProgID.L(32824));
+      WriteMessage(ProgID.L(32824));
 			ProgUtil("", "Tot", "" + globalPos);
-      H("");
-      H("GZ1StartZAnalyse", "TAnalyse");
-      H("");
+      WriteMessage("");
+      WriteMessage("GZ1StartZAnalyse", "TAnalyse");
+      WriteMessage("");
       return true;
     } catch (Exception ex) {
-			H(ex.Message);
+			WriteMessage(ex.Message);
 			return false;
 		}
 	}
 	
-	internal void H(string msg) {
+	internal void WriteMessage(string msg) {
 		base.WriteLine(ProgID.L(33160), msg);
 	}
 
 	/// <summary>
 	/// msg1 is not used; only the resource text for msg2 is written.
 	/// </summary>
-	internal void H(string msg1, string msg2) {
+	internal void WriteMessage(string msg1, string msg2) {
     string m2 = ResourceHelper.GetString(msg2);
 		base.WriteLine(ProgID.L(33160), m2);
 	}
