@@ -1,6 +1,6 @@
 using System;using System.Collections.Generic;using System.Drawing;using System.IO;using System.Windows.Forms;using Brivelin.CyAEC;using Brivelin.CyCore;using Brivelin.CyCore.Collections;using Brivelin.CyCore.Graphics2D;using Brivelin.CyCore.Text;using Brivelin.CyCore.V2D;using Brivelin.CyGUI;using Brivelin.CyGUI.Drawing;using Brivelin.CyMath;using Brivelin.CyMath.Geo2D;using Brivelin.CyMath.Geo3D;using Brivelin.PrilaZo;using Brivelin.PrilaZo.IO;using Brivelin.PrilaZo.Win32;using Brivelin.PlugIns.PsiTherm.Elements;using Brivelin.PlugIns.PsiTherm.Elements.SuperElements;using Brivelin.PlugIns.PsiTherm.Forms;using Brivelin.PlugIns.PsiTherm.Printout;using combit.ListLabel23;using A;using Brivelin.PlugIns.PsiTherm.Utils;
 namespace Brivelin.PlugIns.PsiTherm.Forms.FuExport{internal class PsiExportController{ 
-public PsiThermMainCrtl ge;
+public PsiThermMainCrtl MainControl;
 public ListLabel gf;
 private ProjectSiteAdressData siteAddress;
 private ProjectPlannerAdressData plannerAddress;
@@ -13,7 +13,7 @@ public PsiExportController(PsiThermMainCrtl mainControl)
 logoInfo = new PlannerLogo();
 licenceCompanyKey = TF.L(31352);
 licenceCompany = "";
-this.ge = mainControl;
+this.MainControl = mainControl;
 gf = mainControl.listLabel;
 // The culture name is matched by substring, and German is tested before Polish. Any other culture
 // falls back to English.
@@ -197,7 +197,7 @@ public void L()
 {
 try
 {
-PsiDetailElement detail = PsiDetailElement.Find(ge.TheViewRef.ViewMap.ViewFoil.BaseObjectList);
+PsiDetailElement detail = PsiDetailElement.Find(MainControl.TheViewRef.ViewMap.ViewFoil.BaseObjectList);
 if (detail == null)
 {
 MessageBox.Show(ResourceHelper.GetString(TF.L(21424)));
@@ -301,7 +301,7 @@ return templateFilename;
 private string GetTemplateFilename()
 {
 // This assumes a detail element exists in the current view.
-string templateFilename = GetFilenameToPrintForPage3(PsiDetailElement.Find(ge.TheViewRef.ViewMap.ViewFoil.BaseObjectList).PsiProps);
+string templateFilename = GetFilenameToPrintForPage3(PsiDetailElement.Find(MainControl.TheViewRef.ViewMap.ViewFoil.BaseObjectList).PsiProps);
 if (!File.Exists(templateFilename))
 {
 DialogResult dialogResult = MessageBox.Show(ResourceHelper.GetString(TF.L(23044)) + templateFilename + TF.L(1) + ResourceHelper.GetString(TF.L(19082)));
@@ -349,8 +349,8 @@ props.PrintTemplateFilenamefRSI = chooseTemplateDialog.PsiDetailProps.PrintTempl
 /// </summary>
 private List<PsiThermItem> CreatePrintItems()
 {
-PsiDetailElement detail = PsiDetailElement.Find(ge.TheViewRef.ViewMap.ViewFoil.BaseObjectList);
-List<PsiThermItem> items = L(new List<DetailElementView>() { new DetailElementView(detail, ge.TheViewRef) }, detail.PsiProps
+PsiDetailElement detail = PsiDetailElement.Find(MainControl.TheViewRef.ViewMap.ViewFoil.BaseObjectList);
+List<PsiThermItem> items = L(new List<DetailElementView>() { new DetailElementView(detail, MainControl.TheViewRef) }, detail.PsiProps
             );
 return items;
 
@@ -400,7 +400,7 @@ private Brivelin.CyCore.V2D.V2DObjectList CollectV2DObjects() {
 
 Brivelin.CyCore.V2D.V2DObjectList objects = new Brivelin.CyCore.V2D.V2DObjectList();
 
-foreach (Brivelin.CyCore.Collections.BaseObjectV2DObjectListPair pair in(ge.TheViewRef.ViewMap.ViewMan as Brivelin.CyCore.ViewMan2D).ObjectV2DDictionary) {
+foreach (Brivelin.CyCore.Collections.BaseObjectV2DObjectListPair pair in(MainControl.TheViewRef.ViewMap.ViewMan as Brivelin.CyCore.ViewMan2D).ObjectV2DDictionary) {
 objects.AddRange(pair.Value);
 }
 return objects;
@@ -418,7 +418,7 @@ if ((objects.Count > 0))
 // 300 image.
 double extent = 0.8;
 RenderSqueezer renderer = new RenderSqueezer(new BBox3(new Vector3((-extent), (-extent), 0), new Vector3(extent, extent, 0)), null);
-ViewMan2D viewMan = (ge.TheViewRef.ViewMap.ViewMan as ViewMan2D);
+ViewMan2D viewMan = (MainControl.TheViewRef.ViewMap.ViewMan as ViewMan2D);
 renderer.ViewMan.Scale = viewMan.Scale;
 renderer.AddV2DObjects(objects, false);
 bitmap = (renderer.RenderThumbnail(300, 300)as System.Drawing.Bitmap);

@@ -28,14 +28,14 @@ internal class ExportPicturesForm : Form
  private PictureBox pictureSide7;
  public ExportPicturesForm() { InitializeComponent(); }
  /// <summary>
- /// The owner must be set before Load fires, because FormLoad reads owner.ge. The parameterless
+ /// The owner must be set before Load fires, because FormLoad reads owner.MainControl. The parameterless
  /// constructor leaves it null.
  /// </summary>
  public ExportPicturesForm(PsiExportController owner):this(){this.owner=owner;}
  /// <summary>
  /// Fills the four large boxes only. The seven side boxes are never assigned an image here.
  /// </summary>
- private void FormLoad(object sender, System.EventArgs e){IView view=owner.ge.TheViewRef;Bitmap bitmap=PsiExportController.L(PrintoutPicture.Layout,view);
+ private void FormLoad(object sender, System.EventArgs e){IView view=owner.MainControl.TheViewRef;Bitmap bitmap=PsiExportController.L(PrintoutPicture.Layout,view);
  if(bitmap!=null)pictureTopLeft.Image=bitmap;if((bitmap=PsiExportController.L(PrintoutPicture.ThermalMesh,view))!=null)this.pictureTopRight.Image=bitmap;if((bitmap=PsiExportController.L(PrintoutPicture.Measure,view))!=null)this.pictureBottomLeft.Image=bitmap;
  if((bitmap=PsiExportController.L(PrintoutPicture.PsiResults,view))!=null)this.pictureBottomRight.Image=bitmap;}
  protected override void Dispose( bool disposing ){if( disposing && components != null )components.Dispose();base.Dispose( disposing );}
