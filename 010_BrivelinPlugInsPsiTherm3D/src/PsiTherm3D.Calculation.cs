@@ -622,9 +622,9 @@ namespace Brivelin.PlugIns.PsiTherm3D
             // The control form is created once here, and both property-change events are wired
             // before it is added to the toolbox.
             bu.OnChangeDrawingProperties +=
-                new PsiTherm3DEvents.OnChangeDrawingPropertiesEventHandler(L);
+                new PsiTherm3DEvents.OnChangeDrawingPropertiesEventHandler(OnChangeDrawingProperties);
             bu.OnChangeCalculateProperties +=
-               new PsiTherm3DEvents.OnChangeCalculatePropertiesEventHandler(M);
+               new PsiTherm3DEvents.OnChangeCalculatePropertiesEventHandler(OnChangeCalculateProperties);
             ToolboxItemData toolboxitemdata = new ToolboxItemData(bu, message, bm);
             Application.MDIParent.AddToolboxItem(toolboxitemdata);
         }

@@ -32,9 +32,9 @@ namespace Brivelin.PlugIns.PsiTherm3D
         /// print directly. Setting returnValueAbort to true stops the host's own printing, and
         /// leaving it false hands printing back to the host.
         /// </summary>
-        private void L(PrintViewEventArgs L)
+        private void OnBeforePrintView(PrintViewEventArgs e)
         {
-            if (L.data is ViewMap2D)
+            if (e.data is ViewMap2D)
             {
                 // The last chosen printout type (ZR) is offered as the preselection, and the new
                 // choice is stored for the next request.
@@ -46,39 +46,39 @@ namespace Brivelin.PlugIns.PsiTherm3D
                     // and the plug-in prints nothing itself.
                     if (type.ChooseIndex == 0)
                     {
-                        L.returnValueAbort = false;
+                        e.returnValueAbort = false;
                         return;
                     }
-                    this.L(L.data as IView);
+                    this.PrintPlannerReport(e.data as IView);
                 }
             }
-            else if (L.data is ViewMap3D)
+            else if (e.data is ViewMap3D)
             {
                 // Errors while printing a 3D view are swallowed so that the host still gets
                 // returnValueAbort = true.
                 try
                 {
-                    this.L(L.data as IView);
+                    this.PrintPlannerReport(e.data as IView);
                 }
                 catch
                 {
                 }
             }
-            L.returnValueAbort = true;
+            e.returnValueAbort = true;
         }
 
-        private void L(object L, PrintEventArgs M)
+        private void OnBeginPrint(object sender, PrintEventArgs e)
         {
         }
 
         /// <summary>
         /// Prints the planner report through the static report routine, using the main control bu.
         /// </summary>
-        private void L(IView L)
+        private void PrintPlannerReport(IView view)
         {
             try
             {
-                PsiTherm3D.L(bu, A.CLL.L(0x20d6));
+                PsiTherm3D.PrintReport(bu, A.CLL.L(0x20d6));
             }
             catch (Exception exception)
             {
@@ -90,9 +90,9 @@ namespace Brivelin.PlugIns.PsiTherm3D
         /// Imports slab elements from a file into the active foil of the given view, and adds them
         /// to the current calculation detail.
         /// </summary>
-        private void M(IView L)
+        private void ImportSlabs(IView view)
         {
-            if (L != null)
+            if (view != null)
             {
                 OpenFileDialog dialog = new OpenFileDialog {
                     Filter = A.CLL.L(0x20f5)
@@ -112,7 +112,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                     }
                     try
                     {
-                        C1WBImporter importer = new C1WBImporter(L, dialog.FileName);
+                        C1WBImporter importer = new C1WBImporter(view, dialog.FileName);
                         // Only files of version 2 or later are imported. Older files get an
                         // information message instead.
                         if (importer.FoundVersion >= 2)
@@ -149,7 +149,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                                     // Insertion comes after the children are attached, so the
                                     // detail already owns the elements when the document receives
                                     // them.
-                                    L.Document.Insert(list, L.ActiveFoil, ResourceHelper.GetString(A.CLL.L(0x210c)));
+                                    view.Document.Insert(list, view.ActiveFoil, ResourceHelper.GetString(A.CLL.L(0x210c)));
                                 }
                             }
                         }
@@ -176,7 +176,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         /// from section views that have no plotter, reattaches orphaned 3D super elements to the
         /// detail, and then refreshes the detail.
         /// </summary>
-        private void L(DocumentEventArgs L)
+        private void OnDocumentLoaded(DocumentEventArgs e)
         {
             PsiCollisionElement psiCollisionElement = GetOrCreatePsiCollisionElement();
             // This stays true unless some section view lacked a plotter and was redrawn. It then
@@ -184,7 +184,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             bool withSolidGeometry = true;
             try
             {
-                foreach (object obj2 in L.Document.Views)
+                foreach (object obj2 in e.Document.Views)
                 {
                     IView view = obj2 as IView;
                     if (view == null)
@@ -214,7 +214,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                                 foil.BaseObjectList.RemoveByType(typeof(PsiIsoElement), false);
                                 // Redraws the section from the geometry of the document's detail
                                 // after the old result drawings are removed.
-                                PsiTherm3D.CreatePlot2DElements(view, view.ViewMap as ViewMapGeo, PsiDetail3DElement.Find(L.Document.ActiveFoil), true);
+                                PsiTherm3D.CreatePlot2DElements(view, view.ViewMap as ViewMapGeo, PsiDetail3DElement.Find(e.Document.ActiveFoil), true);
                                 withSolidGeometry = false;
                             }
                         }
@@ -226,10 +226,10 @@ namespace Brivelin.PlugIns.PsiTherm3D
             }
             try
             {
-                PsiDetail3DElement detail3d = PsiDetail3DElement.Find(L.Document.ActiveFoil);
+                PsiDetail3DElement detail3d = PsiDetail3DElement.Find(e.Document.ActiveFoil);
                 if (detail3d != null)
                 {
-                    foreach (object obj4 in L.Document.DocumentGroup.BaseObjectList)
+                    foreach (object obj4 in e.Document.DocumentGroup.BaseObjectList)
                     {
                         // Only groups are searched, and within them only stories. Elements are
                         // taken from each story's current foil.
@@ -270,7 +270,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             }
             // The detail is looked up again because the earlier lookup sat inside a try block
             // whose failure is swallowed.
-            PsiDetail3DElement detail3dEl = PsiDetail3DElement.Find(L.Document.ActiveFoil);
+            PsiDetail3DElement detail3dEl = PsiDetail3DElement.Find(e.Document.ActiveFoil);
             if (detail3dEl != null)
             {
                 // Removing the detail from the view manager and inserting it again makes the views
@@ -283,11 +283,11 @@ namespace Brivelin.PlugIns.PsiTherm3D
             }
         }
 
-        private void L(DocumentCancelEventArgs L)
+        private void OnDocumentWriting(DocumentCancelEventArgs e)
         {
         }
 
-        private void M(DocumentCancelEventArgs L)
+        private void OnDocumentClosing(DocumentCancelEventArgs e)
         {
         }
 
@@ -296,11 +296,11 @@ namespace Brivelin.PlugIns.PsiTherm3D
         /// licence check that may show a dialog, a detail, and a mesh that has at least one entry
         /// in fz.
         /// </summary>
-        private void M(DocumentEventArgs L)
+        private void OnDocumentWritten(DocumentEventArgs e)
         {
             if (PsiTherm3D.L(true))
             {
-                PsiDetail3DElement detail3dEl = PsiDetail3DElement.Find(L.Document.ActiveFoil);
+                PsiDetail3DElement detail3dEl = PsiDetail3DElement.Find(e.Document.ActiveFoil);
                 if (detail3dEl != null)
                 {
                     if (detail3dEl.mesh3D == null)
@@ -586,13 +586,13 @@ namespace Brivelin.PlugIns.PsiTherm3D
         /// Handles clicks from the main control. One click builds solid geometry for every child of
         /// the detail, and the other redraws the view with the current detail properties.
         /// </summary>
-        private static void L(PsiEventArgs L)
+        private static void OnChangeDrawingProperties(PsiEventArgs args)
         {
             try
             {
-                if (L.description == ePsiEventArgsDescription.eClickedConstructSolidGeometrie)
+                if (args.description == ePsiEventArgsDescription.eClickedConstructSolidGeometrie)
                 {
-                    PsiTherm3DMainCrtl data = L.data as PsiTherm3DMainCrtl;
+                    PsiTherm3DMainCrtl data = args.data as PsiTherm3DMainCrtl;
                     if (((data != null) && (data.TheViewRef != null)) && (data.PsiDetailProps != null))
                     {
                         PsiDetail3DElement element = GetActivePsiDetail3DElement();
@@ -607,9 +607,9 @@ namespace Brivelin.PlugIns.PsiTherm3D
                         }
                     }
                 }
-                if (L.description == ePsiEventArgsDescription.eClicked)
+                if (args.description == ePsiEventArgsDescription.eClicked)
                 {
-                    PsiTherm3DMainCrtl data = L.data as PsiTherm3DMainCrtl;
+                    PsiTherm3DMainCrtl data = args.data as PsiTherm3DMainCrtl;
                     if (((data != null) && (data.TheViewRef != null)) && (data.PsiDetailProps != null))
                     {
                         IView theViewRef = data.TheViewRef;
@@ -628,11 +628,11 @@ namespace Brivelin.PlugIns.PsiTherm3D
         /// Handles clear, print and isotherm-distance events. The clear handlers act only when
         /// there is something to clear.
         /// </summary>
-        private static void M(PsiEventArgs L)
+        private static void OnChangeCalculateProperties(PsiEventArgs args)
         {
             try
             {
-                if (L.description == ePsiEventArgsDescription.eClickedAndClearCalculate)
+                if (args.description == ePsiEventArgsDescription.eClickedAndClearCalculate)
                 {
                     PsiDetail3DElement element = GetActivePsiDetail3DElement();
                     if ((element != null) && (element.DataMacroMesh != null))
@@ -646,7 +646,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                         }
                     }
                 }
-                if (L.description == ePsiEventArgsDescription.eClickedAndClearMesh)
+                if (args.description == ePsiEventArgsDescription.eClickedAndClearMesh)
                 {
                     PsiDetail3DElement el = GetActivePsiDetail3DElement();
                     if (el != null && el.DataMacroMesh != null)
@@ -659,24 +659,24 @@ namespace Brivelin.PlugIns.PsiTherm3D
                         }
                     }
                 }
-                switch (L.description)
+                switch (args.description)
                 {
                     case ePsiEventArgsDescription.eClickedPrintOut:
                         {
-                            PsiTherm3DMainCrtl mainCtrl = L.sender as PsiTherm3DMainCrtl;
-                            string printType = L.data as string;
-                            PsiTherm3D.L(mainCtrl, printType);
+                            PsiTherm3DMainCrtl mainCtrl = args.sender as PsiTherm3DMainCrtl;
+                            string printType = args.data as string;
+                            PsiTherm3D.PrintReport(mainCtrl, printType);
                             break;
                         }
                 }
 
                 // Syncs the plotter's isotherm count with the 2D view manager before redrawing. If
                 // the control data is incomplete, the handler returns without redrawing.
-                if (L.description == ePsiEventArgsDescription.eClickedChangeIsoThermDistance)
+                if (args.description == ePsiEventArgsDescription.eClickedChangeIsoThermDistance)
                 {
                     try
                     {
-                        PsiTherm3DMainCrtl data = L.data as PsiTherm3DMainCrtl;
+                        PsiTherm3DMainCrtl data = args.data as PsiTherm3DMainCrtl;
                         if (((data != null) && (data.TheViewRef != null)) && (data.PsiDetailProps != null))
                         {
                             IView theViewRef = data.TheViewRef;
@@ -709,16 +709,16 @@ namespace Brivelin.PlugIns.PsiTherm3D
         }
 
         /// <summary>
-        /// Prints a report of the kind named by M. It needs the licence check, a view and the
+        /// Prints a report of the kind named by reportName. It needs the licence check, a view and the
         /// detail properties, and it stops with a message when the detail has not been calculated.
         /// </summary>
-        private static void L(PsiTherm3DMainCrtl L, string M)
+        private static void PrintReport(PsiTherm3DMainCrtl mainCtrl, string reportName)
         {
             if (PsiTherm3D.L(true))
             {
-                if ((M != null) && ((L != null) && (L.TheViewRef != null)))
+                if ((reportName != null) && ((mainCtrl != null) && (mainCtrl.TheViewRef != null)))
                 {
-                    if (L.PsiDetailProps != null)
+                    if (mainCtrl.PsiDetailProps != null)
                     {
                         ProjectPlannerAdressData data = null;
                         PsiDetail3DElement element = GetActivePsiDetail3DElement();
@@ -745,21 +745,21 @@ namespace Brivelin.PlugIns.PsiTherm3D
                             }
                         }
                         // The sources hold one report, the detail's protocol (ProtocolControl): each kind prints it.
-                        ProtocolControl report = new ProtocolControl(L);
+                        ProtocolControl report = new ProtocolControl(mainCtrl);
                         // An unknown print type creates the report but prints nothing.
-                        if (M == A.CLL.L(0x20d6))
+                        if (reportName == A.CLL.L(0x20d6))
                         {
                             report.PrintProtocol();
                         }
-                        else if (M == A.CLL.L(0x230f))
+                        else if (reportName == A.CLL.L(0x230f))
                         {
                             report.PrintProtocol();
                         }
-                        else if (M == A.CLL.L(0x232e))
+                        else if (reportName == A.CLL.L(0x232e))
                         {
                             report.PrintProtocol();
                         }
-                        else if (M == A.CLL.L(0x2351))
+                        else if (reportName == A.CLL.L(0x2351))
                         {
                             report.PrintProtocol();
                         }
@@ -776,14 +776,14 @@ namespace Brivelin.PlugIns.PsiTherm3D
         /// Points the main control bu at the current detail's properties for the given view. Errors
         /// are ignored.
         /// </summary>
-        internal static void P(IView L)
+        internal static void UpdateMainControl(IView view)
         {
             try
             {
                 PsiDetail3DElement element = GetActivePsiDetail3DElement();
                 if (element != null)
                 {
-                    bu.SetPsiDetailPropertiesReference(element.DetailProps, L);
+                    bu.SetPsiDetailPropertiesReference(element.DetailProps, view);
                 }
             }
             catch

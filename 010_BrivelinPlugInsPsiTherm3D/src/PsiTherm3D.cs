@@ -44,8 +44,8 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				this._plugInHost.MDIParentTool += new MDIParentToolEventHandler(this.ToolClick);
 
 				// action vor printing
-				Application.PrintDocument.OnBeforePrintView += new PrintDocument.OnPrintViewEventHandler(this.L);
-				((System.Drawing.Printing.PrintDocument)Application.PrintDocument).BeginPrint += new System.Drawing.Printing.PrintEventHandler(L);
+				Application.PrintDocument.OnBeforePrintView += new PrintDocument.OnPrintViewEventHandler(this.OnBeforePrintView);
+				((System.Drawing.Printing.PrintDocument)Application.PrintDocument).BeginPrint += new System.Drawing.Printing.PrintEventHandler(OnBeginPrint);
 			
 				// if the Printing Window is open wie restore our current category
 				Application.DocManager.ActiveViewChanged += new ViewEventHandler(this.ActivatedView);
@@ -66,13 +66,13 @@ namespace Brivelin.PlugIns.PsiTherm3D
 
 				// The category image list is restored before writing and after loading. The cursor
 				// image is saved after writing and before closing.
-				Application.DocManager.DocumentWriting +=new DocumentCancelEventHandler(this.L);
+				Application.DocManager.DocumentWriting +=new DocumentCancelEventHandler(this.OnDocumentWriting);
 			
-				Application.DocManager.DocumentLoaded +=new DocumentEventHandler(this.L);
+				Application.DocManager.DocumentLoaded +=new DocumentEventHandler(this.OnDocumentLoaded);
 
-				Application.DocManager.DocumentWritten += new DocumentEventHandler(this.M);
+				Application.DocManager.DocumentWritten += new DocumentEventHandler(this.OnDocumentWritten);
 
-				Application.DocManager.DocumentClosing +=new DocumentCancelEventHandler(this.M);
+				Application.DocManager.DocumentClosing +=new DocumentCancelEventHandler(this.OnDocumentClosing);
 
 				// create a PropertyDialog
 				BaseProperties.AddingDialogPages += new CyGUI.Base.AddDialogPagesEventHandler(this.OnAddDialogPages);
@@ -486,10 +486,10 @@ namespace Brivelin.PlugIns.PsiTherm3D
 				CategorieData.CategoryTools.Add(toolGroup3);
 				toolGroup3.SubOrHowTools.Add(CreateToolsData(A.CLL.L(8155), A.CLL.L(8232), ToolGroup3Tool1ImageIndex, new ToolClickEventHandler(this.OnCopyXYZ)));
 
-				PlugInMenuEntry fileMenuEntry = new PlugInMenuEntry(this, ResourceHelper.GetString(A.CLL.L(8259)), MenuCategories.File, SubMenuCategories.FilePlugIn, new MenuEntryEventHandler(this.M));
+				PlugInMenuEntry fileMenuEntry = new PlugInMenuEntry(this, ResourceHelper.GetString(A.CLL.L(8259)), MenuCategories.File, SubMenuCategories.FilePlugIn, new MenuEntryEventHandler(this.ImportSlabs));
 				plugInHost.MenuAddEntry(fileMenuEntry);
 
-				PlugInMenuEntry extrasMenuEntry = new PlugInMenuEntry(this, ResourceHelper.GetString(A.CLL.L(8304)), MenuCategories.Extras, SubMenuCategories.ExtrasPlugIn, new MenuEntryEventHandler(this.L));
+				PlugInMenuEntry extrasMenuEntry = new PlugInMenuEntry(this, ResourceHelper.GetString(A.CLL.L(8304)), MenuCategories.Extras, SubMenuCategories.ExtrasPlugIn, new MenuEntryEventHandler(this.PrintPlannerReport));
 				plugInHost.MenuAddEntry(extrasMenuEntry);
 
 				#endregion

@@ -140,7 +140,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Extra
                 {
                     viewMap.ShowAll();
                 }
-                PsiTherm3D.P(viewMap.View);
+                PsiTherm3D.UpdateMainControl(viewMap.View);
 
                 return true;
             }

@@ -426,7 +426,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Views
                 // The new section foil is handed to the plug-in (the hydroph setup builds its
                 // detail there).
                 FireOnAddGuides(undoText, activeView, activeView.ViewMap as ViewMap3D, viewMap.ViewFoil as BFoil);
-                PsiTherm3D.P(viewMap.View);
+                PsiTherm3D.UpdateMainControl(viewMap.View);
                 return true;
             }
             catch (Exception ex1)
