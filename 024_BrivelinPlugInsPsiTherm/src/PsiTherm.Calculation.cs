@@ -86,7 +86,7 @@ namespace Brivelin.PlugIns.PsiTherm
                     if (ele != null)
                     {
                         if (string.IsNullOrEmpty(detail.PsiProps.GenePosNum) || string.IsNullOrEmpty(detail.PsiProps.GenePosName1))
-                            PsiTherm.L(detail.PsiProps);
+                            PsiTherm.EditPositionLettering(detail.PsiProps);
 
                         PsiModuleProperties mp = ele.PsiModuleProperties;
 

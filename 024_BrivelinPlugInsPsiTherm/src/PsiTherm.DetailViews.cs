@@ -51,7 +51,7 @@ namespace Brivelin.PlugIns.PsiTherm
       PsiTherm.TE detail = new PsiTherm.TE();
       detail.Modus = ePsiThermModus.psiTherm;
       detail.ModuleCalcTyp = ePsiThermModuleCalcType.none;
-      this.L(e, detail);
+      this.StartDrawing(e, detail);
     }
 
     private void StartModuleReference(Brivelin.CyCore.PlugIn.ProjectStartCategorieEventArgs e)
@@ -60,7 +60,7 @@ namespace Brivelin.PlugIns.PsiTherm
       PsiTherm.TE detail = new PsiTherm.TE();
       detail.Modus = ePsiThermModus.psiTherm_Module;
       detail.ModuleCalcTyp = ePsiThermModuleCalcType.reference;
-      this.L(e, detail);
+      this.StartDrawing(e, detail);
     }
 
     private void StartModuleRealGeometry(Brivelin.CyCore.PlugIn.ProjectStartCategorieEventArgs e)
@@ -69,7 +69,7 @@ namespace Brivelin.PlugIns.PsiTherm
       PsiTherm.TE detail = new PsiTherm.TE();
       detail.Modus = ePsiThermModus.psiTherm_Module;
       detail.ModuleCalcTyp = ePsiThermModuleCalcType.real_geometry;
-      this.L(e, detail);
+      this.StartDrawing(e, detail);
     }
 
     /// <summary>

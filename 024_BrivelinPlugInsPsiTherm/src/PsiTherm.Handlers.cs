@@ -58,7 +58,7 @@ namespace Brivelin.PlugIns.PsiTherm
         private void plugInMenuEntrySectionLibrary_Click(IView activeView)
         {
             if (bh == null)
-                P();
+                CreateMainControl();
             bh.SelectModuleFile(ePsiThermModuleCalcType.reference);
         }
 
@@ -80,10 +80,10 @@ namespace Brivelin.PlugIns.PsiTherm
             catch (Exception e) { Logging.Log(null, e.StackTrace, LoggingType.Error); }
         }
 
-        private static void RenderFEMMesh(IView activeView, Guid parentToolID) { T(); }
-        private static void RenderTemperatureMap(IView activeView, Guid parentToolID) { T(); }
-        private static void RenderHeat(IView activeView, Guid parentToolID) { T(); }
-        private static void renderHorizAverageValue(IView activeView, Guid parentToolID) { T(); }
-        private static void SaveRenderValues(IView activeView, Guid parentToolID) { T(); }
+        private static void RenderFEMMesh(IView activeView, Guid parentToolID) { UpdateMainControl(); }
+        private static void RenderTemperatureMap(IView activeView, Guid parentToolID) { UpdateMainControl(); }
+        private static void RenderHeat(IView activeView, Guid parentToolID) { UpdateMainControl(); }
+        private static void renderHorizAverageValue(IView activeView, Guid parentToolID) { UpdateMainControl(); }
+        private static void SaveRenderValues(IView activeView, Guid parentToolID) { UpdateMainControl(); }
     }
 }

@@ -68,12 +68,12 @@ namespace Brivelin.PlugIns.PsiTherm
 				// being assigned first.
 				Application.DocManager.DocumentCreated += new DocumentEventHandler(this.MyPsiTherm_EndNew);
 				Application.DocManager.DocumentBeforeWriting += new DocumentEventHandler(this.MyPsiTherm_BeginSave);
-				Application.DocManager.ActiveDocumentChanged += new DocumentEventHandler(this.M);
+				Application.DocManager.ActiveDocumentChanged += new DocumentEventHandler(this.OnActiveDocumentChanged);
 				Application.DocManager.ActiveViewChanged += new ViewEventHandler(this.MyPsiTherm_ViewActivated);
 				Application.DocManager.ViewVisibilityChanged += new ViewEventHandler(this.MyPsiTherm_ViewDeactivate);
-				Application.DocManager.DocumentLoaded += new DocumentEventHandler(this.P);
-				Application.DocManager.DocumentWritten += new DocumentEventHandler(this.L);
-				Application.DocManager.DocumentWriting += new DocumentCancelEventHandler(this.L);
+				Application.DocManager.DocumentLoaded += new DocumentEventHandler(this.OnDocumentLoaded);
+				Application.DocManager.DocumentWritten += new DocumentEventHandler(this.OnDocumentWritten);
+				Application.DocManager.DocumentWriting += new DocumentCancelEventHandler(this.OnDocumentWriting);
 				Application.DocManager.DocumentDeserialized += new DocumentEventHandler(this.MyPsiTherm_SetFilename);
 				this.plugInHost = plugInHost;
 				this.plugInHost.ApplicationClosing += new ApplicationClosingEventHandler(this.MyPsiTherm_BeginSaveVersion);

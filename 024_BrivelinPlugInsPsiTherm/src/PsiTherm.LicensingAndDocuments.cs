@@ -414,7 +414,7 @@ namespace Brivelin.PlugIns.PsiTherm
     #endregion
 
     #region Setting Default Project StartUp Modus
-    private void M()
+    private void HideStandardTools()
     {
       try
       {
@@ -441,7 +441,7 @@ namespace Brivelin.PlugIns.PsiTherm
     /// Prepares a newly started drawing. args.returnedData gets the created view, or null if
     /// anything throws, so the host can tell that start-up failed.
     /// </summary>
-    private void L(ProjectStartCategorieEventArgs args, PsiTherm.TE startData)
+    private void StartDrawing(ProjectStartCategorieEventArgs args, PsiTherm.TE startData)
     {
       try
       {
@@ -466,14 +466,14 @@ namespace Brivelin.PlugIns.PsiTherm
       }
     }
 
-    private void L(ProjectStartCategorieEventArgs args)
+    private void StartDrawing(ProjectStartCategorieEventArgs args)
     {
-      this.L(args, new PsiTherm.TE { Modus = ePsiThermModus.psiTherm, ModuleCalcTyp = ePsiThermModuleCalcType.none });
+      this.StartDrawing(args, new PsiTherm.TE { Modus = ePsiThermModus.psiTherm, ModuleCalcTyp = ePsiThermModuleCalcType.none });
     }
     #endregion
 
     #region Views
-    private void L(IView view)
+    private void ShowHelp(IView view)
     {
       try
       {
@@ -485,7 +485,7 @@ namespace Brivelin.PlugIns.PsiTherm
       }
     }
 
-    private void M(IView view)
+    private void EditMaterialDatabase(IView view)
     {
       try
       {
@@ -499,7 +499,7 @@ namespace Brivelin.PlugIns.PsiTherm
     #endregion
 
     #region PsiProps
-    internal static PsiDetailElement aoh()
+    internal static PsiDetailElement GetMainControlElement()
     {
       try
       {
@@ -515,7 +515,7 @@ namespace Brivelin.PlugIns.PsiTherm
     /// Saves the current detail's properties as the dialog defaults and copies them into the shared
     /// base properties, so later details start from these values.
     /// </summary>
-    internal static void L(object sender, EventArgs e)
+    internal static void SaveDetailDefaults(object sender, EventArgs e)
     {
       if(bh == null) return;
       PsiDetailElement detail = bh.GetElement();
@@ -546,7 +546,7 @@ namespace Brivelin.PlugIns.PsiTherm
       }
     }
 
-    internal static void L(PsiDetailProperties props)
+    internal static void EditPositionLettering(PsiDetailProperties props)
     {
       using(PosNumDescriptionDialog dialog = new PosNumDescriptionDialog(props.GenePosNum, props.GenePosName1))
       if(dialog.ShowDialog() == DialogResult.OK)
@@ -561,7 +561,7 @@ namespace Brivelin.PlugIns.PsiTherm
     /// Runs before a module drawing is closed. It makes sure the module has a property set whose
     /// name and description default to the detail's position number and name.
     /// </summary>
-    private void L(DocumentCancelEventArgs e)
+    private void OnDocumentWriting(DocumentCancelEventArgs e)
     {
       try
       {
@@ -619,7 +619,7 @@ namespace Brivelin.PlugIns.PsiTherm
     /// On save, a normal detail exports its results next to the drawing, and a module detail is
     /// stored as a reusable symbol.
     /// </summary>
-    private void L(DocumentEventArgs e)
+    private void OnDocumentWritten(DocumentEventArgs e)
     {
       try
       {
@@ -753,7 +753,7 @@ namespace Brivelin.PlugIns.PsiTherm
     /// Appends a child element to parent. Null or empty text leaves the element without a text
     /// node, so the file holds an empty element rather than empty text.
     /// </summary>
-    private static XmlNode L(XmlDocument document, XmlNode parent, string elementName, string text)
+    private static XmlNode AppendElement(XmlDocument document, XmlNode parent, string elementName, string text)
     {
       XmlNode node = document.CreateElement(elementName);
       parent.AppendChild(node);
@@ -795,7 +795,7 @@ namespace Brivelin.PlugIns.PsiTherm
       }
     }
 
-    private void M(DocumentEventArgs e)
+    private void OnActiveDocumentChanged(DocumentEventArgs e)
     {
 
     }
@@ -806,7 +806,7 @@ namespace Brivelin.PlugIns.PsiTherm
     /// Runs after a drawing is opened. Each view that has a detail gets its colour element if it
     /// has none, links all super elements to the detail, and redraws the detail if any links exist.
     /// </summary>
-    private void P(DocumentEventArgs e)
+    private void OnDocumentLoaded(DocumentEventArgs e)
     {
       try
       {
@@ -860,7 +860,7 @@ namespace Brivelin.PlugIns.PsiTherm
     /// Creates the shared main control, hooks its events and adds it to the toolbox. Editions 0, 2,
     /// 4 and 5 also open the catalog page; editions 1 and 3 do not.
     /// </summary>
-    private static void P()
+    private static void CreateMainControl()
     {
       string title = ResourceHelper.GetString(TF.L(771));
       Image icon = new Bitmap(typeof(PsiTherm), TF.L(6812));
@@ -888,7 +888,7 @@ namespace Brivelin.PlugIns.PsiTherm
     /// Points the control at the detail of its current view and brings the toolbox item to the
     /// front. It does nothing without a view or a detail.
     /// </summary>
-    internal static void T()
+    internal static void UpdateMainControl()
     {
       try
       {
@@ -910,7 +910,7 @@ namespace Brivelin.PlugIns.PsiTherm
       }
     }
 
-    private void L(bool enable)
+    private void EnableCategoryTools(bool enable)
     {
       // Starts at index 1, so the first category tool is never enabled or disabled here.
       for(int index = 1; index < this.v.CategoryTools.Count; index++)

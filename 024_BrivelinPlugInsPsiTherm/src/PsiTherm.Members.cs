@@ -25,7 +25,7 @@ namespace Brivelin.PlugIns.PsiTherm
         /// <summary>The detail of the main control.</summary>
         internal static PsiDetailElement GetData()
         {
-            return aoh();
+            return GetMainControlElement();
         }
 
         internal static void ChangeDrawingProperties(PsiEventArgs args)

@@ -330,7 +330,7 @@ namespace Brivelin.PlugIns.PsiTherm
 
                     Application.MDIParent.ActivateToolboxItem(bh);
 
-                    L(true);
+                    EnableCategoryTools(true);
 
                     // The plug-in tools are added to the main toolbar only once. The flag is
                     // cleared again in MyPsiTherm_EndNew, so after a new document the next detail
@@ -352,7 +352,7 @@ namespace Brivelin.PlugIns.PsiTherm
                 {
                     Application.MDIParent.ActivateToolboxItemDocViewer();
 
-                    L(false);
+                    EnableCategoryTools(false);
                 }
             }
             catch (Exception ex)
@@ -378,7 +378,7 @@ namespace Brivelin.PlugIns.PsiTherm
                 // on demand before anything below uses it.
                 if (bh == null)
                 {
-                    P();
+                    CreateMainControl();
                 }
 
                 // Wenn die "normale" Ansicht (with Ribbon-Bar Schalter im Einstellungs Dialog)
@@ -391,7 +391,7 @@ namespace Brivelin.PlugIns.PsiTherm
                     {
                         if (Application.ActiveViewMan.ViewManKey != VIEMAN_PSIDETAIL_GUID)
                         {
-                            L(false);
+                            EnableCategoryTools(false);
                         }
                     }
                 }
@@ -479,7 +479,7 @@ namespace Brivelin.PlugIns.PsiTherm
                         // an existing name is never replaced.
                         if (String.IsNullOrEmpty(e.Document.DocumentFileName))
                         {
-                            PsiDetailElement MyPsiDetail = aoh();
+                            PsiDetailElement MyPsiDetail = GetMainControlElement();
                             //Sobald neues PSIDetail erstellt wird
                             if (MyPsiDetail != null && MyPsiDetail.PsiProps != null)
                             {
@@ -488,7 +488,7 @@ namespace Brivelin.PlugIns.PsiTherm
                                 if (String.IsNullOrEmpty(MyPsiDetail.PsiProps.GenePosNum) 
                                     || String.IsNullOrEmpty(MyPsiDetail.PsiProps.GenePosName1))
                                 {
-                                    L(MyPsiDetail.PsiProps);
+                                    EditPositionLettering(MyPsiDetail.PsiProps);
                                 }
  
                                 // Example: number "12" and name "Wall/Base" give "12 Wall/Base".
@@ -685,7 +685,7 @@ namespace Brivelin.PlugIns.PsiTherm
         /// </summary>
         void SuperTools_SetCategoryTools(IView aView, bool enable, bool update)
         {
-            L(enable);
+            EnableCategoryTools(enable);
         }
 
         /// <summary>

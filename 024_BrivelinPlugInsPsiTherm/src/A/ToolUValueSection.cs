@@ -583,7 +583,7 @@ namespace A
 			{
 				psiDetailElement.PsiProps.DrawUValueSectionElements = true;
 
-				Brivelin.PlugIns.PsiTherm.PsiTherm.T();   //Update der Schaltflächen-visue.
+				Brivelin.PlugIns.PsiTherm.PsiTherm.UpdateMainControl();   //Update der Schaltflächen-visue.
 
 				PsiDetailElement.UpdateDrawing(this.startViewMap.View, psiDetailElement.PsiProps);
 			}

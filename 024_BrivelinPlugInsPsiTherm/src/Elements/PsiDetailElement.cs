@@ -533,11 +533,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 					{
 						case eCalculationType.psiValue:
 						PsiProps.CalcType = ePsiThermTypeOfCalculation.psiValue;
-						PsiTherm.T();
+						PsiTherm.UpdateMainControl();
 						break;
 						case eCalculationType.fRSI:
 						PsiProps.CalcType = ePsiThermTypeOfCalculation.fValue;
-						PsiTherm.T();
+						PsiTherm.UpdateMainControl();
 						break;
 					}
 				}
@@ -594,7 +594,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
 			{
 				PsiProps.GenePosNum = posNum;
 				PsiProps.GenePosName1 = posName;
-				PsiTherm.T();
+				PsiTherm.UpdateMainControl();
 			}
 		}
 

@@ -343,7 +343,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements
             if (v2dObjects != null) // must be there
             {
                 // calculate graphic for symbol representation
-                PsiDetailElement psiDetailElement = PsiTherm.aoh();
+                PsiDetailElement psiDetailElement = PsiTherm.GetMainControlElement();
                 if (psiDetailElement != null)
                 {
                     PsiDetailProperties psiProps = psiDetailElement.PsiProps;

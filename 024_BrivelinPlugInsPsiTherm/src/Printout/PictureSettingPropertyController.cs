@@ -23,7 +23,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
         public PictureSettingPropertyController(PsiDetailProperties psiDetailProps)
         {
             m_detailProps = psiDetailProps;
-            m_psiDetail = PsiTherm.aoh();
+            m_psiDetail = PsiTherm.GetMainControlElement();
 
             if (m_detailProps != null)
             {
@@ -92,7 +92,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
             // Saving as standard commits the current dialog values first, so they are kept even if
             // the dialog is later cancelled.
             this.CopyDialogProperties();
-            PsiTherm.L(sender, null);
+            PsiTherm.SaveDetailDefaults(sender, null);
         }
 
         void dlg_OnWorksPictureNeeded(object sender, PictureSettingPropertyEventArgs e)

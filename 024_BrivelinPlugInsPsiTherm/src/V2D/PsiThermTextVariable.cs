@@ -59,7 +59,7 @@ namespace Brivelin.PlugIns.PsiTherm.V2D
             }
 
             // When no detail is selected, the base implementation decides the text.
-            PsiDetailElement detailElement = PsiTherm.aoh();
+            PsiDetailElement detailElement = PsiTherm.GetMainControlElement();
 
             if (detailElement != null)
             {

@@ -479,7 +479,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
                 // properties come from the parent.
                 if (ParentObj == null)
                 {
-                    ParentObj = PsiTherm.aoh();
+                    ParentObj = PsiTherm.GetMainControlElement();
                 }
                 
                 PsiDetailProperties psiProps = ParentObj.PsiProps;

@@ -169,7 +169,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.ColorBar
 					document.Insert (aec, foil, undoText); 
 				}
 				
-				PsiTherm.T();
+				PsiTherm.UpdateMainControl();
 			}
 			catch (Exception e)
 			{

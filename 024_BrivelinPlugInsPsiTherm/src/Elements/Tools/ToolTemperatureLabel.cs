@@ -219,7 +219,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
                             {
                                 psiDetailElement.PsiProps.DrawLabels = true;
 
-                                PsiTherm.T();   //Update der Schaltflächen-visue.
+                                PsiTherm.UpdateMainControl();   //Update der Schaltflächen-visue.
 
                                 PsiDetailElement.UpdateDrawing(this.startViewMap.View, psiDetailElement.PsiProps);
                             }
