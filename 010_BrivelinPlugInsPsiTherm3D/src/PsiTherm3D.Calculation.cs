@@ -123,7 +123,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                         {
                             Tool cpFactorUTool =
                                 new ToolColorBar(
-                                    Plot2DElement.GetPlotData2DFromFoil((BFoil)bu.TheViewRef.ViewMap.ViewFoil),
+                                    Plot2DElement.GetPlotData2DFromFoil((BFoil)mainControl.TheViewRef.ViewMap.ViewFoil),
                                     activeView, ResourceHelper.GetString("t_facorU"),
                                     Tool.ExclusiveMode.StayOn);
                             activeView.Document.ToolStack.Push(cpFactorUTool, true);
@@ -149,7 +149,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                         {
                             Tool cpHeatTool =
                                 new ToolMaterialLegend(
-                                    bu.TheViewRef.ViewMap.ViewFoil,
+                                    mainControl.TheViewRef.ViewMap.ViewFoil,
                                     activeView, ResourceHelper.GetString("t_heatFlow"),
                                     Tool.ExclusiveMode.StayOn);  
                             activeView.Document.ToolStack.Push(cpHeatTool, true);
@@ -174,7 +174,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                         {
                             Tool cpBoundaryTool =
                                 new ToolBoundaryLegend(
-                                    bu.TheViewRef.ViewMap.ViewFoil,
+                                    mainControl.TheViewRef.ViewMap.ViewFoil,
                                     activeView, ResourceHelper.GetString("t_temperature"),
                                     Tool.ExclusiveMode.StayOn);
                             activeView.Document.ToolStack.Push(cpBoundaryTool, true);
@@ -618,14 +618,14 @@ namespace Brivelin.PlugIns.PsiTherm3D
             string message = ResourceHelper.GetString("t_HeatFlow");
            
             Bitmap bm = new Bitmap(typeof(PsiTherm3D), CLL.L(12847));
-            bu = new PsiTherm3DMainCrtl();
+            mainControl = new PsiTherm3DMainCrtl();
             // The control form is created once here, and both property-change events are wired
             // before it is added to the toolbox.
-            bu.OnChangeDrawingProperties +=
+            mainControl.OnChangeDrawingProperties +=
                 new PsiTherm3DEvents.OnChangeDrawingPropertiesEventHandler(OnChangeDrawingProperties);
-            bu.OnChangeCalculateProperties +=
+            mainControl.OnChangeCalculateProperties +=
                new PsiTherm3DEvents.OnChangeCalculatePropertiesEventHandler(OnChangeCalculateProperties);
-            ToolboxItemData toolboxitemdata = new ToolboxItemData(bu, message, bm);
+            ToolboxItemData toolboxitemdata = new ToolboxItemData(mainControl, message, bm);
             Application.MDIParent.AddToolboxItem(toolboxitemdata);
         }
         
@@ -635,7 +635,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
                 // This does nothing until the control form has a view reference; the reference is
                 // passed with the properties on each update.
-                if (bu.TheViewRef == null)
+                if (mainControl.TheViewRef == null)
                 {
                     return;
                 }
@@ -644,8 +644,8 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 {
                     return;
                 }
-                bu.SetPsiDetailPropertiesReference(psiDet.DetailProps, bu.TheViewRef);
-                Application.MDIParent.ActivateToolboxItem(bu); 
+                mainControl.SetPsiDetailPropertiesReference(psiDet.DetailProps, mainControl.TheViewRef);
+                Application.MDIParent.ActivateToolboxItem(mainControl); 
             }
             catch (Exception ex)
             {

@@ -34,7 +34,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         /// <summary>The host's serial number of the plug-in, kept for ProductSerialNumber.</summary>
         private string _sernum { get { return productSerialNumber; } set { productSerialNumber = value; } }
         /// <summary>The tool group was activated for the current document.</summary>
-        private bool bw;
+        private bool toolGroupActivated;
         /// <summary>Read only by FechUIdlg_It_onComplete, which nothing calls; no step fills it.</summary>
         private readonly List<object> bx = new List<object>();
         /// <summary>Demo time.</summary>
@@ -48,9 +48,9 @@ namespace Brivelin.PlugIns.PsiTherm3D
         /// <summary>1 for a student or special licence, else 0 (the licence check).</summary>
         private static long t;
         /// <summary>The printout type chosen last, offered as the preselection.</summary>
-        private int ZR;
+        private int lastPrintoutType;
         /// <summary>The plug-in's main control (calculation options panel).</summary>
-        private static PsiTherm3DMainCrtl bu;
+        private static PsiTherm3DMainCrtl mainControl;
 
         /// <summary>The boundary table (data\PsiVal.xml), loaded at the start.</summary>
         private static Elements3D.Boundarys.Boundary4108Table3D boundary4108Table;

@@ -36,12 +36,12 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             if (e.data is ViewMap2D)
             {
-                // The last chosen printout type (ZR) is offered as the preselection, and the new
+                // The last chosen printout type (lastPrintoutType) is offered as the preselection, and the new
                 // choice is stored for the next request.
-                AskPrintoutType type = new AskPrintoutType(ZR);
+                AskPrintoutType type = new AskPrintoutType(lastPrintoutType);
                 if (type.ShowDialog() == DialogResult.OK)
                 {
-                    ZR = type.ChooseIndex;
+                    lastPrintoutType = type.ChooseIndex;
                     // Choice 0 keeps the host's standard printout, so returnValueAbort stays false
                     // and the plug-in prints nothing itself.
                     if (type.ChooseIndex == 0)
@@ -72,13 +72,13 @@ namespace Brivelin.PlugIns.PsiTherm3D
         }
 
         /// <summary>
-        /// Prints the planner report through the static report routine, using the main control bu.
+        /// Prints the planner report through the static report routine, using the main control, mainControl.
         /// </summary>
         private void PrintPlannerReport(IView view)
         {
             try
             {
-                PsiTherm3D.PrintReport(bu, A.CLL.L(0x20d6));
+                PsiTherm3D.PrintReport(mainControl, A.CLL.L(0x20d6));
             }
             catch (Exception exception)
             {
@@ -773,7 +773,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         }
 
         /// <summary>
-        /// Points the main control bu at the current detail's properties for the given view. Errors
+        /// Points the main control, mainControl, at the current detail's properties for the given view. Errors
         /// are ignored.
         /// </summary>
         internal static void UpdateMainControl(IView view)
@@ -783,7 +783,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
                 PsiDetail3DElement element = GetActivePsiDetail3DElement();
                 if (element != null)
                 {
-                    bu.SetPsiDetailPropertiesReference(element.DetailProps, view);
+                    mainControl.SetPsiDetailPropertiesReference(element.DetailProps, view);
                 }
             }
             catch

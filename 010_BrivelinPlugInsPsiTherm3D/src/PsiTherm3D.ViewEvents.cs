@@ -75,18 +75,18 @@ namespace Brivelin.PlugIns.PsiTherm3D
 					PsiDetail3DElement psiThermElement = GetActivePsiDetail3DElement();
 					if (psiThermElement != null)
 					{
-						bu.SetPsiDetailPropertiesReference(psiThermElement.DetailProps, e.View);
+						mainControl.SetPsiDetailPropertiesReference(psiThermElement.DetailProps, e.View);
 
-						Application.MDIParent.ActivateToolboxItem(bu);
+						Application.MDIParent.ActivateToolboxItem(mainControl);
 
 						TuneOtherViewDependTools(true, e.View.ViewMap.ViewMan.ViewManKey == VIEMAN_PERSPECTIVE_GUID ||
 							e.View.ViewMap.ViewMan.ViewManKey == VIEMAN_SECTIONVIEW_GUID); //show user specific elements
 
-						// bw makes the tool group activation run once per document; ClosedDocument
+						// toolGroupActivated makes the tool group activation run once per document; ClosedDocument
 						// clears it so the next document activates the group again.
-						if (!bw)
+						if (!toolGroupActivated)
 						{
-							this.bw = true;
+							this.toolGroupActivated = true;
 
 							//Actually expand group but force MainToolBar to remember it expanded (necc. if user switched to another group before module was activated)
 							Object objEvent = Application.MDIParent.CategoryGetToolObject(this.CategorieData.CategoryID);
@@ -215,7 +215,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             // Clears the flag set in ActivatedView so the tool group is activated again for the
             // next document.
-            this.bw = false; //Reset
+            this.toolGroupActivated = false; //Reset
         }
 
         private void HelpTopics(IView view)
@@ -414,7 +414,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             {
 				// The main control is created lazily on the first tool click before any tool
 				// handler can use it.
-				if (bu == null) CreatePsiTherm3DCtrlForm();
+				if (mainControl == null) CreatePsiTherm3DCtrlForm();
 
                 // Only left button clicks are handled; other event types and buttons are ignored.
                 if ((e.typ == eMDIParentToolEventHandlerTyp.ToolClick) && (e.button == MouseButtons.Left))
