@@ -601,18 +601,18 @@ namespace Brivelin.PlugIns.PsiTherm
       // "Real" psi: 
       Brivelin.PlugIns.PsiTherm.Elements.PsiDetailElement detail = new Brivelin.PlugIns.PsiTherm.Elements.PsiDetailElement(view.Document, fillProps, detailProps);
 
-      // The detail is inserted before bp is read and before the standard layers are attached,
+      // The detail is inserted before currentTe is read and before the standard layers are attached,
       // which need it as their parent.
       view.Document.InsertExclusively(detail, viewMap as Brivelin.CyCore.IViewMap, Document.UndoMode.On);
 
 
-      // bp is read once and then cleared, so its Modus and ModuleCalcTyp go to one detail only;
+      // currentTe is read once and then cleared, so its Modus and ModuleCalcTyp go to one detail only;
       // later details keep the defaults from their properties.
-      if (bp != null)
+      if (currentTe != null)
       {
-          detail.PsiProps.Modus = bp.Modus;
-          detail.PsiProps.ModuleCalcType = bp.ModuleCalcTyp;
-          bp = null;
+          detail.PsiProps.Modus = currentTe.Modus;
+          detail.PsiProps.ModuleCalcType = currentTe.ModuleCalcTyp;
+          currentTe = null;
       }
 
       if (add)

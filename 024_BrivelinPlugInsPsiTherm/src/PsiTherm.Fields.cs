@@ -16,12 +16,7 @@ namespace Brivelin.PlugIns.PsiTherm
     /// </summary>
     public partial class PsiTherm
     {
-        /// <summary>The main control (calculation and drawing options panel).</summary>
-        private static PsiThermMainCrtl bh { get { return mainControl; } set { mainControl = value; } }
-        private static Boundary4108Table bi { get { return boundary4108Table; } set { boundary4108Table = value; } }
         private static ulong bj { get { return maxCount; } }
-        /// <summary>The start data of the detail the next new drawing gets.</summary>
-        private static TE bp { get { return currentTe; } set { currentTe = value; } }
         /// <summary>The licence data string was read once this session.</summary>
         private static bool br { get { return isLoaded; } set { isLoaded = value; } }
         private CategoryToolsData v { get { return categoryToolsData; } }

@@ -57,9 +57,9 @@ namespace Brivelin.PlugIns.PsiTherm
         /// <summary>Opens the module library (the module files' folder) through the main control.</summary>
         private void plugInMenuEntrySectionLibrary_Click(IView activeView)
         {
-            if (bh == null)
+            if (mainControl == null)
                 CreateMainControl();
-            bh.SelectModuleFile(ePsiThermModuleCalcType.reference);
+            mainControl.SelectModuleFile(ePsiThermModuleCalcType.reference);
         }
 
         private void plugInMenuEntrySectionLibrary_Click(IView activeView, Guid parentToolID)

@@ -306,7 +306,7 @@ namespace Brivelin.PlugIns.PsiTherm
 
     internal static Boundary4108Table Boundary4108Table
     {
-      get { return bi; }
+      get { return boundary4108Table; }
     }
 
     public string Description
@@ -445,7 +445,7 @@ namespace Brivelin.PlugIns.PsiTherm
     {
       try
       {
-        bp = startData;
+        currentTe = startData;
         Document document = args.dataDoc as Document;
         BFoil foil = args.dataFoil as BFoil;
         double scale = args.scale;
@@ -477,7 +477,7 @@ namespace Brivelin.PlugIns.PsiTherm
     {
       try
       {
-        Help.ShowHelp(bh, TF.L(6582));
+        Help.ShowHelp(mainControl, TF.L(6582));
       }
       catch(Exception ex)
       {
@@ -503,7 +503,7 @@ namespace Brivelin.PlugIns.PsiTherm
     {
       try
       {
-        return bh.GetElement();
+        return mainControl.GetElement();
       }
       catch
       {
@@ -517,14 +517,14 @@ namespace Brivelin.PlugIns.PsiTherm
     /// </summary>
     internal static void SaveDetailDefaults(object sender, EventArgs e)
     {
-      if(bh == null) return;
-      PsiDetailElement detail = bh.GetElement();
+      if(mainControl == null) return;
+      PsiDetailElement detail = mainControl.GetElement();
       // Nothing is saved when there is no control, no detail or no property set.
       if(detail == null || detail.PsiProps == null) return;
       try
       {
         PsiDetailProperties props = detail.PsiProps;
-        ICyDialogDefaultsProvider defaultsProvider = bh.PsiDetailProps;
+        ICyDialogDefaultsProvider defaultsProvider = mainControl.PsiDetailProps;
         if(defaultsProvider != null)
         {
           PsiDetailPage page = new PsiDetailPage();
@@ -542,7 +542,7 @@ namespace Brivelin.PlugIns.PsiTherm
       }
       catch(Exception ex)
       {
-        Logging.Log(bh, ex.StackTrace, LoggingType.Error);
+        Logging.Log(mainControl, ex.StackTrace, LoggingType.Error);
       }
     }
 
@@ -553,7 +553,7 @@ namespace Brivelin.PlugIns.PsiTherm
       {
         props.GenePosNum = dialog.PositionNumber;
         props.GenePosName1 = dialog.Description;
-        bh.UpdateDialogData(false);
+        mainControl.UpdateDialogData(false);
       }
     }
 
@@ -565,7 +565,7 @@ namespace Brivelin.PlugIns.PsiTherm
     {
       try
       {
-        PsiDetailElement detail = bh.GetElement();
+        PsiDetailElement detail = mainControl.GetElement();
         if(detail.PsiProps.Modus == ePsiThermModus.psiTherm_Module)
         {
           switch(detail.PsiProps.Modus)
@@ -623,7 +623,7 @@ namespace Brivelin.PlugIns.PsiTherm
     {
       try
       {
-        PsiDetailElement detail = bh.GetElement();
+        PsiDetailElement detail = mainControl.GetElement();
         switch(detail.PsiProps.Modus)
         {
           #region PsiTherm + PsiMod
@@ -865,10 +865,10 @@ namespace Brivelin.PlugIns.PsiTherm
       string title = ResourceHelper.GetString(TF.L(771));
       Image icon = new Bitmap(typeof(PsiTherm), TF.L(6812));
 
-      bh = new PsiThermMainCrtl();
-      bh.OnChangeDrawingProperties += new PsiThermEvents.OnChangeDrawingPropertiesEventHandler(OnClicked);
-      bh.OnChangeCalculateProperties += new PsiThermEvents.OnChangeCalculatePropertiesEventHandler(OnCommand);
-      ToolboxItemData toolboxItem = new ToolboxItemData(bh, title, icon);
+      mainControl = new PsiThermMainCrtl();
+      mainControl.OnChangeDrawingProperties += new PsiThermEvents.OnChangeDrawingPropertiesEventHandler(OnClicked);
+      mainControl.OnChangeCalculateProperties += new PsiThermEvents.OnChangeCalculatePropertiesEventHandler(OnCommand);
+      ToolboxItemData toolboxItem = new ToolboxItemData(mainControl, title, icon);
       CyApplication.MDIParent.AddToolboxItem(toolboxItem);
 
       long edition = ag;
@@ -892,17 +892,17 @@ namespace Brivelin.PlugIns.PsiTherm
     {
       try
       {
-        if(bh.TheViewRef == null) return;
+        if(mainControl.TheViewRef == null) return;
 
 
-        PsiDetailElement detail = PsiDetailElement.Find(bh.TheViewRef.ViewMap.ViewFoil.BaseObjectList);
+        PsiDetailElement detail = PsiDetailElement.Find(mainControl.TheViewRef.ViewMap.ViewFoil.BaseObjectList);
         if(detail == null)
         {
           return;
         }
 
-        bh.SetPsiDetailPropertiesReference(detail.PsiProps, bh.TheViewRef);
-        CyApplication.MDIParent.ActivateToolboxItem(bh);
+        mainControl.SetPsiDetailPropertiesReference(detail.PsiProps, mainControl.TheViewRef);
+        CyApplication.MDIParent.ActivateToolboxItem(mainControl);
       }
       catch(Exception ex)
       {

@@ -41,8 +41,8 @@ namespace Brivelin.PlugIns.PsiTherm
         /// <summary>The main control shows the detail's values again after an element is inserted.</summary>
         internal static void UpdateOpenWorkbenches()
         {
-            if (bh != null)
-                bh.UpdateDialogData(false);
+            if (mainControl != null)
+                mainControl.UpdateDialogData(false);
         }
 
         internal static void PsiModelModified()
@@ -63,8 +63,8 @@ namespace Brivelin.PlugIns.PsiTherm
         /// <summary>Calculates the main control's detail once more.</summary>
         internal static void DebugAdditionalRun(object sender, EventArgs e)
         {
-            if (psiTherm != null && bh != null && bh.TheViewRef != null)
-                psiTherm.Calculate(bh.TheViewRef, false, false);
+            if (psiTherm != null && mainControl != null && mainControl.TheViewRef != null)
+                psiTherm.Calculate(mainControl.TheViewRef, false, false);
         }
     }
 }

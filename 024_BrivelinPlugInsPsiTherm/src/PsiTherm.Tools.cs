@@ -295,7 +295,7 @@ namespace Brivelin.PlugIns.PsiTherm
 			
 		}
 		/// <summary>
-		/// Does nothing when bh reports no colouring. The detail is found through bh's view foil,
+		/// Does nothing when mainControl reports no colouring. The detail is found through mainControl's view foil,
 		/// not through activeView, so both must refer to the same view or the bar attaches to
 		/// another detail.
 		/// </summary>
@@ -303,7 +303,7 @@ namespace Brivelin.PlugIns.PsiTherm
 		{
 			try
 			{
-				if(!bh.isNoColoring(true))
+				if(!mainControl.isNoColoring(true))
 				{
 					if(activeView != null)
 					{
@@ -311,7 +311,7 @@ namespace Brivelin.PlugIns.PsiTherm
 						{
 							if (activeView.Document!=null)
 							{
-								Tool newTool = new ToolColorBar(PsiDetailElement.Find((BFoil)bh.TheViewRef.ViewMap.ViewFoil),
+								Tool newTool = new ToolColorBar(PsiDetailElement.Find((BFoil)mainControl.TheViewRef.ViewMap.ViewFoil),
 									activeView.Document,activeView.ActiveFoil,
 									ResourceHelper.GetString(A.TF.L(9517)),Tool.ExclusiveMode.singleActive);
 								activeView.Document.ToolStack.Push(newTool as Tool,true);
@@ -330,7 +330,7 @@ namespace Brivelin.PlugIns.PsiTherm
 			try
 			{
 				// Both legend handlers are gated by the same isNoLegend check.
-				if(!bh.isNoLegend(true))
+				if(!mainControl.isNoLegend(true))
 				{
 					if(activeView != null)
 					{
@@ -338,7 +338,7 @@ namespace Brivelin.PlugIns.PsiTherm
 						{
 							if (activeView.Document!=null)
 							{
-								Tool newTool = new ToolMaterialLegend(PsiDetailElement.Find((BFoil)bh.TheViewRef.ViewMap.ViewFoil),
+								Tool newTool = new ToolMaterialLegend(PsiDetailElement.Find((BFoil)mainControl.TheViewRef.ViewMap.ViewFoil),
 									activeView.Document,activeView.ActiveFoil,
 									ResourceHelper.GetString(A.TF.L(4042)),Tool.ExclusiveMode.singleActive);
 								activeView.Document.ToolStack.Push(newTool as Tool,true);
@@ -354,7 +354,7 @@ namespace Brivelin.PlugIns.PsiTherm
 		{
 			try
 			{
-				if(!bh.isNoLegend(true))
+				if(!mainControl.isNoLegend(true))
 				{
 					if(activeView != null)
 					{
@@ -362,7 +362,7 @@ namespace Brivelin.PlugIns.PsiTherm
 						{
 							if (activeView.Document!=null)
 							{
-								Tool newTool = new ToolBoundaryLegend(PsiDetailElement.Find((BFoil)bh.TheViewRef.ViewMap.ViewFoil),
+								Tool newTool = new ToolBoundaryLegend(PsiDetailElement.Find((BFoil)mainControl.TheViewRef.ViewMap.ViewFoil),
 									activeView.Document,activeView.ActiveFoil,
 									ResourceHelper.GetString(A.TF.L(4284)),Tool.ExclusiveMode.singleActive);
 								activeView.Document.ToolStack.Push(newTool,true);

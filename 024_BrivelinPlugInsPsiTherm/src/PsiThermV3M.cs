@@ -150,7 +150,7 @@ namespace Brivelin.PlugIns.PsiTherm
                     // Whether the module page opens in module mode depends on the active detail,
                     // not on the sender. With no active detail the page is built as if no module
                     // element were open.
-                    PsiDetailElement moduleParentElement = bh.GetElement();
+                    PsiDetailElement moduleParentElement = mainControl.GetElement();
                     bool IsOpenMoudleElement = (moduleParentElement != null) ? moduleParentElement.PsiProps.Modus == ePsiThermModus.psiTherm_Module : false;
 
                     PsiModuleProperties MyProps = sender as PsiModuleProperties;
@@ -326,9 +326,9 @@ namespace Brivelin.PlugIns.PsiTherm
 
                     // The detail's properties are bound to this view before the toolbox is
                     // activated, so the toolbox works on the detail of the view just activated.
-                    bh.SetPsiDetailPropertiesReference(MyPsiDetail.PsiProps, e.View);
+                    mainControl.SetPsiDetailPropertiesReference(MyPsiDetail.PsiProps, e.View);
 
-                    Application.MDIParent.ActivateToolboxItem(bh);
+                    Application.MDIParent.ActivateToolboxItem(mainControl);
 
                     EnableCategoryTools(true);
 
@@ -376,7 +376,7 @@ namespace Brivelin.PlugIns.PsiTherm
             {
                 // Toolbar events can arrive before the plug-in instance exists, so it is created
                 // on demand before anything below uses it.
-                if (bh == null)
+                if (mainControl == null)
                 {
                     CreateMainControl();
                 }
@@ -466,7 +466,7 @@ namespace Brivelin.PlugIns.PsiTherm
         {
             try
             {
-                PsiDetailElement MyActivePsiDetail = bh.GetElement();
+                PsiDetailElement MyActivePsiDetail = mainControl.GetElement();
 
                 ePsiThermModus MyModus = (MyActivePsiDetail != null) ? MyActivePsiDetail.PsiProps.Modus : default(ePsiThermModus);
 
