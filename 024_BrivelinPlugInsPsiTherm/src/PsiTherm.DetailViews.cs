@@ -112,7 +112,7 @@ namespace Brivelin.PlugIns.PsiTherm
           detail.PsiProps.SetViewName(view);
 
           // Toolbars are activated only when the category yields a tool object.
-          object toolObject = Brivelin.CyCore.Application.MDIParent.CategoryGetToolObject(v.CategoryID);
+          object toolObject = Brivelin.CyCore.Application.MDIParent.CategoryGetToolObject(categoryToolsData.CategoryID);
           if (toolObject != null)
             Brivelin.CyCore.Application.MDIParent.MainToolbarsManager_ActivatePluginTools(toolObject);
         }

@@ -19,10 +19,7 @@ namespace Brivelin.PlugIns.PsiTherm
         private static ulong bj { get { return maxCount; } }
         /// <summary>The licence data string was read once this session.</summary>
         private static bool br { get { return isLoaded; } set { isLoaded = value; } }
-        private CategoryToolsData v { get { return categoryToolsData; } }
         private string r { get { return typCode; } }
-        private string n { get { return version; } }
-        private string u { get { return date; } }
         internal static Guid VIEMAN_PSIDETAIL_GUID { get { return ELDERO_PSIDETAIL_GUID; } }
         private static PsiTherm m_plugInInstance { get { return psiTherm; } set { psiTherm = value; } }
         private static string m_strProfessionalization { get { return ai; } set { ai = value; } }

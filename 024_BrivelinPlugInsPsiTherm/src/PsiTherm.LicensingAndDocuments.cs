@@ -399,12 +399,12 @@ namespace Brivelin.PlugIns.PsiTherm
 
     public string SToday
     {
-      get { return u; }
+      get { return date; }
     }
 
     public string Version
     {
-      get { return n; }
+      get { return version; }
     }
 
     public string ApplicationID
@@ -913,9 +913,9 @@ namespace Brivelin.PlugIns.PsiTherm
     private void EnableCategoryTools(bool enable)
     {
       // Starts at index 1, so the first category tool is never enabled or disabled here.
-      for(int index = 1; index < this.v.CategoryTools.Count; index++)
+      for(int index = 1; index < this.categoryToolsData.CategoryTools.Count; index++)
       {
-        ToolsData tool = this.v.CategoryTools[index];
+        ToolsData tool = this.categoryToolsData.CategoryTools[index];
         if(tool != null)
         {
           CyApplication.MDIParent.CategoryEnableTool(tool.ToolID, enable);

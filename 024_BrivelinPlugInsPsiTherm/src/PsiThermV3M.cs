@@ -340,7 +340,7 @@ namespace Brivelin.PlugIns.PsiTherm
                         bk = true;
 
                         //! Infragistic Toolbartools for PsiTherm hinzufügen
-                        object MyCategory = Application.MDIParent.CategoryGetToolObject(v.CategoryID);
+                        object MyCategory = Application.MDIParent.CategoryGetToolObject(categoryToolsData.CategoryID);
                         // If the category is not found, the tools are not activated, and the flag
                         // stays set until the next new document.
                         if (MyCategory != null)
