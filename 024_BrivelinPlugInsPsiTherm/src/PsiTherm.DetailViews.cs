@@ -48,7 +48,7 @@ namespace Brivelin.PlugIns.PsiTherm
     private void StartPsiTherm(Brivelin.CyCore.PlugIn.ProjectStartCategorieEventArgs e)
     {
       // Plain psi calculation, without module calculation.
-      PsiTherm.TE detail = new PsiTherm.TE();
+      PsiTherm.StartMode detail = new PsiTherm.StartMode();
       detail.Modus = ePsiThermModus.psiTherm;
       detail.ModuleCalcTyp = ePsiThermModuleCalcType.none;
       this.StartDrawing(e, detail);
@@ -57,7 +57,7 @@ namespace Brivelin.PlugIns.PsiTherm
     private void StartModuleReference(Brivelin.CyCore.PlugIn.ProjectStartCategorieEventArgs e)
     {
       // Module mode calculated against the reference.
-      PsiTherm.TE detail = new PsiTherm.TE();
+      PsiTherm.StartMode detail = new PsiTherm.StartMode();
       detail.Modus = ePsiThermModus.psiTherm_Module;
       detail.ModuleCalcTyp = ePsiThermModuleCalcType.reference;
       this.StartDrawing(e, detail);
@@ -66,7 +66,7 @@ namespace Brivelin.PlugIns.PsiTherm
     private void StartModuleRealGeometry(Brivelin.CyCore.PlugIn.ProjectStartCategorieEventArgs e)
     {
       // Module mode calculated on the real geometry.
-      PsiTherm.TE detail = new PsiTherm.TE();
+      PsiTherm.StartMode detail = new PsiTherm.StartMode();
       detail.Modus = ePsiThermModus.psiTherm_Module;
       detail.ModuleCalcTyp = ePsiThermModuleCalcType.real_geometry;
       this.StartDrawing(e, detail);
@@ -601,18 +601,18 @@ namespace Brivelin.PlugIns.PsiTherm
       // "Real" psi: 
       Brivelin.PlugIns.PsiTherm.Elements.PsiDetailElement detail = new Brivelin.PlugIns.PsiTherm.Elements.PsiDetailElement(view.Document, fillProps, detailProps);
 
-      // The detail is inserted before currentTe is read and before the standard layers are attached,
+      // The detail is inserted before currentStartMode is read and before the standard layers are attached,
       // which need it as their parent.
       view.Document.InsertExclusively(detail, viewMap as Brivelin.CyCore.IViewMap, Document.UndoMode.On);
 
 
-      // currentTe is read once and then cleared, so its Modus and ModuleCalcTyp go to one detail only;
+      // currentStartMode is read once and then cleared, so its Modus and ModuleCalcTyp go to one detail only;
       // later details keep the defaults from their properties.
-      if (currentTe != null)
+      if (currentStartMode != null)
       {
-          detail.PsiProps.Modus = currentTe.Modus;
-          detail.PsiProps.ModuleCalcType = currentTe.ModuleCalcTyp;
-          currentTe = null;
+          detail.PsiProps.Modus = currentStartMode.Modus;
+          detail.PsiProps.ModuleCalcType = currentStartMode.ModuleCalcTyp;
+          currentStartMode = null;
       }
 
       if (add)

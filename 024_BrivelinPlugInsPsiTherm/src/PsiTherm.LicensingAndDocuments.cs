@@ -441,11 +441,11 @@ namespace Brivelin.PlugIns.PsiTherm
     /// Prepares a newly started drawing. args.returnedData gets the created view, or null if
     /// anything throws, so the host can tell that start-up failed.
     /// </summary>
-    private void StartDrawing(ProjectStartCategorieEventArgs args, PsiTherm.TE startData)
+    private void StartDrawing(ProjectStartCategorieEventArgs args, PsiTherm.StartMode startData)
     {
       try
       {
-        currentTe = startData;
+        currentStartMode = startData;
         Document document = args.dataDoc as Document;
         BFoil foil = args.dataFoil as BFoil;
         double scale = args.scale;
@@ -468,7 +468,7 @@ namespace Brivelin.PlugIns.PsiTherm
 
     private void StartDrawing(ProjectStartCategorieEventArgs args)
     {
-      this.StartDrawing(args, new PsiTherm.TE { Modus = ePsiThermModus.psiTherm, ModuleCalcTyp = ePsiThermModuleCalcType.none });
+      this.StartDrawing(args, new PsiTherm.StartMode { Modus = ePsiThermModus.psiTherm, ModuleCalcTyp = ePsiThermModuleCalcType.none });
     }
     #endregion
 

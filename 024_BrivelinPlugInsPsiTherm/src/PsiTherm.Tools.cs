@@ -76,11 +76,11 @@ namespace Brivelin.PlugIns.PsiTherm
 		/// <summary>
 		/// Keeps the current mode and module calculation type together.
 		/// </summary>
-		internal class TE
+		internal class StartMode
 		{
 			private ePsiThermModus modus;
 			private ePsiThermModuleCalcType moduleCalcTyp;
-			public TE()
+			public StartMode()
 			{
 			}
 			public ePsiThermModus Modus

@@ -188,7 +188,7 @@ namespace Brivelin.PlugIns.PsiTherm
         private static ToolsData firstToolsData = null;
         private static ToolsData secondToolsData = null;
         private static ToolsData thirdToolsData = null;
-        private static TE currentTe = null;
+        private static StartMode currentStartMode = null;
         /// <summary>
         /// This is the default size used where no size is supplied.
         /// </summary>
