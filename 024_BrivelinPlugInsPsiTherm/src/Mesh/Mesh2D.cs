@@ -643,8 +643,8 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
         /// </summary>
         protected void AssignElementsToModules()
         {
-            // Every module list is replaced first, then refilled from each element's ha. The cast
-            // requires every element's ha to be a MeshZone.
+            // Every module list is replaced first, then refilled from each element's Owner. The cast
+            // requires every element's Owner to be a MeshZone.
             foreach (MeshZone m in Modules)
             {
                 m.Elements = new List<MeshElement>();
