@@ -114,8 +114,8 @@ namespace A
         }
         index.Cells[0].Value = str1;
         DataGridViewCell cell1 = index.Cells[1];
-        string str3 = String.Format(TF.L(33185), (object) Math.Round(boundaryElement.BoundProps.Data.psiTemp));
-        cell1.Value = (object) str3;
+        string str3 = String.Format(TF.L(33185), Math.Round(boundaryElement.BoundProps.Data.psiTemp));
+        cell1.Value = str3;
         // Temperatures below 0.0001 are coloured blue and all others red, so 0 counts as blue
         // while 0.00011 counts as red.
         if (boundaryElement.BoundProps.Data.psiTemp < 0.0001)
@@ -127,7 +127,7 @@ namespace A
         // the reset button, show the no-room text.
         if (boundaryElement.BoundProps.RoomNumber > 0)
           str4 = boundaryElement.BoundProps.RoomNumber.ToString();
-        index.Cells[2].Value = (object) str4;
+        index.Cells[2].Value = str4;
       }
     }
 
@@ -149,7 +149,7 @@ namespace A
       }
       catch (Exception ex)
       {
-        Logging.Log((object) this, ex.StackTrace, LoggingType.Error);
+        Logging.Log(this, ex.StackTrace, LoggingType.Error);
         isUpdating = false;
       }
     }
@@ -177,9 +177,9 @@ namespace A
         }
         catch (Exception ex)
         {
-          Logging.Log((object) this, ex.StackTrace, LoggingType.Error);
+          Logging.Log(this, ex.StackTrace, LoggingType.Error);
           MessageBox.Show(TF.L(33204));
-          cell.Value = (object) TF.L(12672);
+          cell.Value = TF.L(12672);
         }
       }
       catch
