@@ -87,7 +87,7 @@ namespace Brivelin.CyCore
       mRotate = Rotate,
       positionalTransformations = Move|Rotate,
 
-      // Named by the main program's modification buttons of another version (008 MDIParent.3.cs);
+      // Named by the main program's modification buttons of another version (008 MDIParent.PlugIns.cs);
       // no object of this version allows them (every bit above is taken): they are no bit.
       None = Undefined,
       Combine = Undefined,

@@ -125,7 +125,7 @@ namespace Brivelin.CyApp
 		private string bc { get { return mEditedDocumentAuxFilename; } set { mEditedDocumentAuxFilename = value; } }
 		private Brivelin.CyCore.Printing.PrintDocument bk { get { return mPrintDocument; } }
 
-		// The names MDIParent.7.cs's click handlers use: the modification category menu and its
+		// The names MDIParent.ClickBypass.cs's click handlers use: the modification category menu and its
 		// toolbar (_bypass_this: the checked category's tools), the toolbar of the menu entry
 		// handlers' popups (_menuEntryHandlers, whose popups are plug-in menus: the plug-in menus
 		// toolbar; _bypass_this0 takes every click on that toolbar's own buttons, so it is not bx,

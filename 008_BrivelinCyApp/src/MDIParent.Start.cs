@@ -84,7 +84,7 @@ namespace Brivelin.CyApp
 			return HandleFunctionNotAvailable(tool, button);
 		}
 
-		// The rest of the chain: MDIParent.7.cs's handlers (category menu, plug-in tools by id, the
+		// The rest of the chain: MDIParent.ClickBypass.cs's handlers (category menu, plug-in tools by id, the
 		// cultures menu, plug-in menu entries). The bookkeeping before a click (L) is in no file
 		// and does nothing; after it (M) the toolbars update a handler left open ends (a category
 		// click ends in SetSelectionMode(false), which leaves its update to the caller).

@@ -26,7 +26,7 @@ namespace Brivelin.CyCore.PlugIn
 		Project		= 90,
 		New			= 100,
 		Extras		= 110,
-		// Named by the main program's plug-in menu entries of another version (008 MDIParent.3.cs).
+		// Named by the main program's plug-in menu entries of another version (008 MDIParent.PlugIns.cs).
 		PlugInAnalysisMenu	= 120,
 		PlugInIntervalMenu	= 130,
 		PlugInWizardMenu	= 140
