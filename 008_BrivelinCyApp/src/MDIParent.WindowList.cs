@@ -195,11 +195,11 @@ namespace Brivelin.CyApp
         {
             try
             {
-                A.ZR e = A.BR.L(tb);
+                A.ToolState e = A.BR.L(tb);
 
                 if (e != null)
                 {
-                    setting = e.ee;
+                    setting = e.setting;
                     return true;
                 }
 
@@ -221,11 +221,11 @@ namespace Brivelin.CyApp
         {
             try
             {
-                A.ZR e = A.BR.L(tool);
+                A.ToolState e = A.BR.L(tool);
 
                 if (e != null)
                 {
-                    eToolBarSetting q = e.ee;
+                    eToolBarSetting q = e.setting;
                     if (q == eToolBarSetting.FUNCTION_NOT_AVAILABLE)
                     {
                         string os = P(tool, button) as string;

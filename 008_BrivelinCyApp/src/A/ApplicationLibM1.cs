@@ -18,7 +18,7 @@ namespace A
 	internal class ToolBarSettingsApplier
 	{
 
-		public static ZR GetToolState(ToolBase tool)
+		public static ToolState GetToolState(ToolBase tool)
 		{
 			return toolStates.L(tool);
 		}
@@ -29,7 +29,7 @@ namespace A
 			{
 				// The requested setting is recorded before the tool is touched, so GetToolState
 				// reports what was asked even if the update below fails.
-				toolStates.L(new ZR(tool, setting));
+				toolStates.L(new ToolState(tool, setting));
 
 				if (null != tool.SharedProps) /* check is necessary */
 				{

@@ -7,7 +7,7 @@ namespace A
 	/// </summary>
 	internal static class BR
 	{
-		internal static ZR L(ToolBase tool)
+		internal static ToolState L(ToolBase tool)
 		{
 			return ToolBarSettingsApplier.GetToolState(tool);
 		}

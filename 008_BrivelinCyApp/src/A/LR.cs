@@ -8,16 +8,16 @@ namespace A
 	/// </summary>
 	internal class LR
 	{
-		private readonly Dictionary<string, ZR> states = new Dictionary<string, ZR>();
+		private readonly Dictionary<string, ToolState> states = new Dictionary<string, ToolState>();
 
-		internal void L(ZR state)
+		internal void L(ToolState state)
 		{
 			states[state.tool.Key] = state;
 		}
 
-		internal ZR L(ToolBase tool)
+		internal ToolState L(ToolBase tool)
 		{
-			ZR state;
+			ToolState state;
 			return tool != null && states.TryGetValue(tool.Key, out state) ? state : null;
 		}
 	}

@@ -6,15 +6,15 @@ namespace A
 	/// <summary>
 	/// The setting asked for one tool (ToolBarSettingsApplier records it).
 	/// </summary>
-	internal class ZR
+	internal class ToolState
 	{
 		internal readonly ToolBase tool;
-		internal readonly eToolBarSetting ee;
+		internal readonly eToolBarSetting setting;
 
-		internal ZR(ToolBase tool, eToolBarSetting setting)
+		internal ToolState(ToolBase tool, eToolBarSetting setting)
 		{
 			this.tool = tool;
-			this.ee = setting;
+			this.setting = setting;
 		}
 	}
 }
