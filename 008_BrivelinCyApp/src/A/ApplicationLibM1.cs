@@ -20,16 +20,16 @@ namespace A
 
 		public static ToolState GetToolState(ToolBase tool)
 		{
-			return toolStates.L(tool);
+			return toolStates.Get(tool);
 		}
-		private static LR toolStates = new LR();
+		private static ToolStates toolStates = new ToolStates();
 		private static bool ApplySetting(ToolBase tool, eToolBarSetting setting)
 		{
 			try
 			{
 				// The requested setting is recorded before the tool is touched, so GetToolState
 				// reports what was asked even if the update below fails.
-				toolStates.L(new ToolState(tool, setting));
+				toolStates.Set(new ToolState(tool, setting));
 
 				if (null != tool.SharedProps) /* check is necessary */
 				{
