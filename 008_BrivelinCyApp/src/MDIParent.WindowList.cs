@@ -195,7 +195,7 @@ namespace Brivelin.CyApp
         {
             try
             {
-                A.ToolState e = A.BR.L(tb);
+                A.ToolState e = A.ToolStateLookup.GetToolState(tb);
 
                 if (e != null)
                 {
@@ -221,7 +221,7 @@ namespace Brivelin.CyApp
         {
             try
             {
-                A.ToolState e = A.BR.L(tool);
+                A.ToolState e = A.ToolStateLookup.GetToolState(tool);
 
                 if (e != null)
                 {

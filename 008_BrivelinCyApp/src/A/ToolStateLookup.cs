@@ -5,9 +5,9 @@ namespace A
 	/// <summary>
 	/// The setting recorded for a tool (ToolBarSettingsApplier.GetToolState).
 	/// </summary>
-	internal static class BR
+	internal static class ToolStateLookup
 	{
-		internal static ToolState L(ToolBase tool)
+		internal static ToolState GetToolState(ToolBase tool)
 		{
 			return ToolBarSettingsApplier.GetToolState(tool);
 		}
