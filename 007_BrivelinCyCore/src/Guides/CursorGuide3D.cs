@@ -33,7 +33,7 @@ namespace Brivelin.CyCore.Guides
         /// <summary>
         /// builds the cross lines
         /// </summary>
-        private A.HT crossLines = new A.HT();
+        private A.CrossLines crossLines = new A.CrossLines();
 
         /// <summary>
         /// ctor
@@ -229,13 +229,13 @@ namespace Brivelin.CyCore.Guides
         private void DrawCross(Matrix34 m, float lineWidth)
         {
             float width = 1.0f;
-            // Color.Empty leaves the line's own default color in place (see AddLines); only the P
-            // and T parts get an explicit red.
-            AddLines(crossLines.L(m), width, false, true, System.Drawing.Color.Empty);
-            AddLines(crossLines.M(m), width, false, true, System.Drawing.Color.Empty);
+            // Color.Empty leaves the line's own default color in place (see AddLines); only the XHalfArm
+            // and YHalfArm parts get an explicit red.
+            AddLines(crossLines.XArm(m), width, false, true, System.Drawing.Color.Empty);
+            AddLines(crossLines.YArm(m), width, false, true, System.Drawing.Color.Empty);
             width = 2.0f;
-            AddLines(crossLines.P(m), width, false, true, System.Drawing.Color.Red);
-            AddLines(crossLines.T(m), width, false, true, System.Drawing.Color.Red);
+            AddLines(crossLines.XHalfArm(m), width, false, true, System.Drawing.Color.Red);
+            AddLines(crossLines.YHalfArm(m), width, false, true, System.Drawing.Color.Red);
         }
 
 

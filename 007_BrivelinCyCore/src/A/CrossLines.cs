@@ -5,26 +5,26 @@ namespace A
 
     /// <summary>
     /// Builds the lines of a guide cursor's cross in its unit square, carried into place by a matrix:
-    /// L and M the whole arms along x and y, P and T their positive halves.
+    /// XArm and YArm the whole arms along x and y, XHalfArm and YHalfArm their positive halves.
     /// </summary>
-    internal class HT
+    internal class CrossLines
     {
-        internal Line3[] L(Matrix34 m)
+        internal Line3[] XArm(Matrix34 m)
         {
             return Lines(m, -1.0, 0.0, 1.0, 0.0);
         }
 
-        internal Line3[] M(Matrix34 m)
+        internal Line3[] YArm(Matrix34 m)
         {
             return Lines(m, 0.0, -1.0, 0.0, 1.0);
         }
 
-        internal Line3[] P(Matrix34 m)
+        internal Line3[] XHalfArm(Matrix34 m)
         {
             return Lines(m, 0.0, 0.0, 1.0, 0.0);
         }
 
-        internal Line3[] T(Matrix34 m)
+        internal Line3[] YHalfArm(Matrix34 m)
         {
             return Lines(m, 0.0, 0.0, 0.0, 1.0);
         }
