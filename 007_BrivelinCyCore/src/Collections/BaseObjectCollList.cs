@@ -516,14 +516,14 @@ namespace Brivelin.CyCore.Collections
 		}
 		#endregion
 
-		#region [BaseObjectCollList.DT]
+		#region [BaseObjectCollList.ReadOnlyBaseObjectCollList]
 		/// <summary>
 		/// Read-only view. It shares the same Data as the source list, so changes made through the
 		/// source are visible through the view. Every mutating member throws NotSupportedException.
 		/// </summary>
-		private sealed class DT : BaseObjectCollList
+		private sealed class ReadOnlyBaseObjectCollList : BaseObjectCollList
 		{
-			public DT( Data data )
+			public ReadOnlyBaseObjectCollList( Data data )
 				: base( data )
 			{
 			}
@@ -611,7 +611,7 @@ namespace Brivelin.CyCore.Collections
 			/// </summary>
 			public override object Clone()
 			{
-				return new DT( ( (BaseObjectCollList)base.Clone() )._data );
+				return new ReadOnlyBaseObjectCollList( ( (BaseObjectCollList)base.Clone() )._data );
 			}
 
 			public override void Insert( int index, IBaseObject value )
@@ -1301,7 +1301,7 @@ namespace Brivelin.CyCore.Collections
 				throw new ArgumentNullException( A.A.L( "ENG:collection parameter is a null reference" ) );
 
 			// The view wraps the source's Data object directly rather than a copy.
-			return new DT( collection._data );
+			return new ReadOnlyBaseObjectCollList( collection._data );
 		}
 		#endregion
 
