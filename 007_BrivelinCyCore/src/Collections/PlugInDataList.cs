@@ -96,10 +96,10 @@ namespace Brivelin.CyCore.Collections
 		/// Wraps the same Data instance as the list it was made from, so changes made through that
 		/// list remain visible here. All mutators throw NotSupportedException.
 		/// </summary>
-		private sealed class YT : PlugInDataList
+		private sealed class ReadOnlyPlugInDataList : PlugInDataList
 		{
 	 
-			public YT( Data aData ) : base( aData )
+			public ReadOnlyPlugInDataList( Data aData ) : base( aData )
 			{
 			}
 
@@ -192,7 +192,7 @@ namespace Brivelin.CyCore.Collections
 			{
 				// The clone keeps the read-only wrapper around a copied Data, so it does not
 				// follow later changes to the source list.
-				return new YT( ( ( PlugInDataList ) base.Clone() )._data );
+				return new ReadOnlyPlugInDataList( ( ( PlugInDataList ) base.Clone() )._data );
 			}
 
 
@@ -690,7 +690,7 @@ namespace Brivelin.CyCore.Collections
 		{
 			if ( collection == null )
 				throw new ArgumentNullException( "collection" );
-			return new YT( collection._data );
+			return new ReadOnlyPlugInDataList( collection._data );
 		}
 
 
