@@ -406,18 +406,18 @@ namespace Brivelin.CyCore.Collections
 
 		#endregion
 
-		#region ET
+		#region ReadOnlyStringObjectDictionary
 
 		/// <summary>
 		/// The read-only wrapper shares the same data as the dictionary it wraps, so later changes
 		/// made through the original show through it. Every mutating member throws
 		/// NotSupportedException.
 		/// </summary>
-		sealed private class ET : StringObjectDictionary
+		sealed private class ReadOnlyStringObjectDictionary : StringObjectDictionary
 		{
 			#region Constructors
 
-			public ET(IT data) : base(data)
+			public ReadOnlyStringObjectDictionary(IT data) : base(data)
 			{
 			}
 
@@ -527,7 +527,7 @@ namespace Brivelin.CyCore.Collections
 			{
 				// Clones through the base class, which copies into new data, and then wraps that
 				// copy. The clone stays read-only but no longer follows the original.
-				return new StringObjectDictionary.ET( ((StringObjectDictionary)base.Clone())._data );
+				return new StringObjectDictionary.ReadOnlyStringObjectDictionary( ((StringObjectDictionary)base.Clone())._data );
 			}
 
 			#endregion
@@ -1713,7 +1713,7 @@ namespace Brivelin.CyCore.Collections
 			if (collection == null)
 				throw new ArgumentNullException(A.UA.L(245879));
 
-			return new StringObjectDictionary.ET(collection._data);
+			return new StringObjectDictionary.ReadOnlyStringObjectDictionary(collection._data);
 		}
 
 		#endregion
