@@ -422,7 +422,7 @@ namespace Brivelin.CyCore.Collections
 
 			// Writes through the wrapper throw, but changes through the original list still show
 			// up in it.
-			return new VT(collection._data);
+			return new ReadOnlyTypeList(collection._data);
 		}
 
 		/// <summary>
@@ -871,12 +871,12 @@ namespace Brivelin.CyCore.Collections
 		/// <summary>
 		/// Read-only, fixed size wrapper for <see cref="TypeList"/>.
 		/// </summary>
-		sealed class VT : TypeList
+		sealed class ReadOnlyTypeList : TypeList
 		{
 			/// <summary>
 			/// Creates new instance.
 			/// </summary>
-			public VT(TypeList.Data data) : base(data)
+			public ReadOnlyTypeList(TypeList.Data data) : base(data)
 			{}
 
 
@@ -921,7 +921,7 @@ namespace Brivelin.CyCore.Collections
 			/// tied to the original list.
 			/// </summary>
 			public override Object Clone()
-			{ return new VT(((TypeList)base.Clone())._data); }
+			{ return new ReadOnlyTypeList(((TypeList)base.Clone())._data); }
 
 			public override void Insert(Int32 index, Type value)
 			{ throw new NotSupportedException(); }
