@@ -618,7 +618,7 @@ namespace Brivelin.CyCore.Collections {
                 throw new ArgumentNullException(SR.GetString(SR.ArgumentNull_Collection));
             // Wraps the same holder instead of copying, so the result tracks later changes made
             // through collection.
-            return new ST(collection._data);
+            return new ReadOnlyTypeStringDictionary(collection._data);
         }
 
         /// <summary>
@@ -722,9 +722,9 @@ namespace Brivelin.CyCore.Collections {
         /// changes made through the original list show through the wrapper. Every mutating member
         /// that is virtual in the base is overridden to throw NotSupportedException.
         /// </summary>
-        private sealed class ST : TypeStringDictionary {
+        private sealed class ReadOnlyTypeStringDictionary : TypeStringDictionary {
 
-            public ST(FT data) : base(data) { }
+            public ReadOnlyTypeStringDictionary(FT data) : base(data) { }
 
             #region TypeStringCollection members
 
@@ -756,7 +756,7 @@ namespace Brivelin.CyCore.Collections {
             /// clone of a read-only list stays read-only.
             /// </summary>
             public override object Clone() {
-                return new ST(((TypeStringDictionary)base.Clone())._data);
+                return new ReadOnlyTypeStringDictionary(((TypeStringDictionary)base.Clone())._data);
             }
             public override void Insert(int index, TypeStringPair entry) {
                 throw new NotSupportedException(SR.GetString(SR.NotSupported_ReadOnly));
