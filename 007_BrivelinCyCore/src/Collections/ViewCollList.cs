@@ -182,10 +182,10 @@ namespace Brivelin.CyCore.Collections
         /// it is, so Remove also throws once it finds a match. Any new mutating member added to the
         /// base class must also be overridden here.
         /// </summary>
-        private sealed class RA : ViewCollList
+        private sealed class ReadOnlyViewCollList : ViewCollList
         {
 
-            public RA(Data array)
+            public ReadOnlyViewCollList(Data array)
                 : base(array)
             { }
             public override Int32 Capacity
@@ -257,7 +257,7 @@ namespace Brivelin.CyCore.Collections
             /// </summary>
             public override Object Clone()
             {
-                return new RA(((ViewCollList)base.Clone())._data);
+                return new ReadOnlyViewCollList(((ViewCollList)base.Clone())._data);
             }
             public override void Insert(Int32 index, Brivelin.CyCore.IView value)
             {
@@ -922,7 +922,7 @@ namespace Brivelin.CyCore.Collections
             }
             // Wraps the same Data instead of copying it, so the wrapper costs O(1) and stays in
             // step with the original.
-            return new RA(collection._data);
+            return new ReadOnlyViewCollList(collection._data);
         }
         /// <summary>
         /// Removes the first occurrence of a specific <see cref="IView"/> from the <see cref="Array"/>.
