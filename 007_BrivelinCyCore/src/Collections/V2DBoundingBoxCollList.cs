@@ -337,7 +337,7 @@ namespace Brivelin.CyCore.Collections
 			{
 				throw new System.ArgumentNullException(A.UA.L(35415));
 			}
-			return new ZA(collection._data);
+			return new ReadOnlyV2DBoundingBoxCollList(collection._data);
 		}
 		public void Remove(Brivelin.CyCore.V2D.V2DBoundingBox value)
 		{
@@ -637,9 +637,9 @@ namespace Brivelin.CyCore.Collections
 				_index = -1;
 			}
 		}
-		private sealed class ZA: V2DBoundingBoxCollList
+		private sealed class ReadOnlyV2DBoundingBoxCollList: V2DBoundingBoxCollList
 		{
-			public ZA(Data L): base(L) {}
+			public ReadOnlyV2DBoundingBoxCollList(Data data): base(data) {}
 			public override int Capacity
 			{
 				get
@@ -705,7 +705,7 @@ namespace Brivelin.CyCore.Collections
 			}
 			public override object Clone()
 			{
-				return new ZA(((V2DBoundingBoxCollList)base.Clone())._data);
+				return new ReadOnlyV2DBoundingBoxCollList(((V2DBoundingBoxCollList)base.Clone())._data);
 			}
 			public override void Insert(int index, Brivelin.CyCore.V2D.V2DBoundingBox value)
 			{
