@@ -461,7 +461,7 @@ namespace Brivelin.CyCore.V2D
         /// Hashtable key for a triangle edge given by two vertex indices; the edge (a, b) equals
         /// (b, a) so that shared edges meet in the same bucket.
         /// </summary>
-        private struct MT
+        private struct EdgeKey
         {
             public int V1;
             public int V2;
@@ -485,7 +485,7 @@ namespace Brivelin.CyCore.V2D
                 {
                     return false;
                 }
-                MT mt = (MT)obj;
+                EdgeKey mt = (EdgeKey)obj;
                 return (this.V1 == mt.V1 && this.V2 == mt.V2) ||
                     (this.V1 == mt.V2 && this.V2 == mt.V1);
             }
@@ -539,7 +539,7 @@ namespace Brivelin.CyCore.V2D
 
                     for (int j = 0; j < 3; ++j)
                     {
-                        MT mt = new MT();
+                        EdgeKey mt = new EdgeKey();
                         mt.V1 = face[j];
                         mt.V2 = face[(j + 1) % 3];
                         if (adjEdg.Contains(mt))
@@ -555,7 +555,7 @@ namespace Brivelin.CyCore.V2D
 
                 foreach (DictionaryEntry de in adjEdg)
                 {
-                    MT mt = (MT)de.Value;
+                    EdgeKey mt = (EdgeKey)de.Value;
                     displayList.GetVertex(mt.V1, v1);
                     displayList.GetVertex(mt.V2, v2);
                     v1.Transform(meshTransform);
