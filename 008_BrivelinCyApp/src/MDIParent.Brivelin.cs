@@ -277,24 +277,24 @@ namespace Brivelin.CyApp
 
         void CreateStatusPanels()
         {
-            UltraStatusPanel panel = this.bo.Panels.Add(PanelStyle.Text);
+            UltraStatusPanel panel = this.mStatusBar.Panels.Add(PanelStyle.Text);
             panel.SizingMode = PanelSizingMode.Spring;
-            this.cg = panel;
+            this.mInfoPanel = panel;
 
-            panel = this.bo.Panels.Add(PanelStyle.Text);
+            panel = this.mStatusBar.Panels.Add(PanelStyle.Text);
             panel.SizingMode = PanelSizingMode.Fixed;
             panel.Width = 80;
-            this.ch = panel;
+            this.mNorthPanel = panel;
 
-            panel = this.bo.Panels.Add(PanelStyle.Text);
+            panel = this.mStatusBar.Panels.Add(PanelStyle.Text);
             panel.SizingMode = PanelSizingMode.Fixed;
             panel.Width = 80;
-            this.ci = panel;
+            this.mEastPanel = panel;
 
-            panel = this.bo.Panels.Add(PanelStyle.Text);
+            panel = this.mStatusBar.Panels.Add(PanelStyle.Text);
             panel.SizingMode = PanelSizingMode.Fixed;
             panel.Width = 80;
-            this.cj = panel;
+            this.mHeightPanel = panel;
         }
 
         void InitializeTabbedMdi()

@@ -106,11 +106,6 @@ namespace Brivelin.CyApp
 		private string bj = string.Empty;	// last guide or measure family
 
 		// The readable fields of MDIParent.cs under the names the other parts use.
-		private UltraStatusBar bo { get { return mStatusBar; } }
-		private UltraStatusPanel cg { get { return mInfoPanel; } set { mInfoPanel = value; } }
-		private UltraStatusPanel ch { get { return mNorthPanel; } set { mNorthPanel = value; } }
-		private UltraStatusPanel ci { get { return mEastPanel; } set { mEastPanel = value; } }
-		private UltraStatusPanel cj { get { return mHeightPanel; } set { mHeightPanel = value; } }
 		private UltraTabbedMdiManager cm { get { return mTabbedMdiManager; } }
 		private UltraDockManager cn { get { return mDockManager; } }
 		private Catalog cw { get { return mCatalog; } }

@@ -217,7 +217,7 @@ namespace Brivelin.CyApp
 		    if(command == A.MR.L(6083)){
 		        StateButtonTool stateButton = tool as StateButtonTool;
 		        if(stateButton != null && button == MouseButtons.Left){
-		            bo.Visible = stateButton.Checked;
+		            mStatusBar.Visible = stateButton.Checked;
 		        }
 		        return true;
 		    }
