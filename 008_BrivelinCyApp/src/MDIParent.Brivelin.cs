@@ -14,7 +14,7 @@ namespace Brivelin.CyApp
         {
             get
             {
-                return this.cm.Enabled;
+                return this.mTabbedMdiManager.Enabled;
             }
         }
 
@@ -253,24 +253,24 @@ namespace Brivelin.CyApp
 
         void InitializeCatalogDirectories()
         {
-            this.cw.RootDirectory = Brivelin.PrilaZo.GlobalConfig.CatalogPath;
-            this.cw.ObjectsDirectory =
+            this.mCatalog.RootDirectory = Brivelin.PrilaZo.GlobalConfig.CatalogPath;
+            this.mCatalog.ObjectsDirectory =
                 IO.IOManager.IORegistry[IO.CyFileType.Object].DefaultPaths.GetDefaultPathListItem()
                     .GetSubPath(Brivelin.PrilaZo.GlobalConfig.CatalogPath);
 
-            this.cw.TexturesDirectory =
+            this.mCatalog.TexturesDirectory =
                 IO.IOManager.IORegistry[IO.CyFileType.Image].DefaultPaths.GetDefaultPathListItem()
                     .GetSubPath(Brivelin.PrilaZo.GlobalConfig.CatalogPath);
 
-            this.cw.MaterialsDirectory =
+            this.mCatalog.MaterialsDirectory =
                 IO.IOManager.IORegistry[IO.CyFileType.Material].DefaultPaths.GetDefaultPathListItem()
                     .GetSubPath(Brivelin.PrilaZo.GlobalConfig.CatalogPath);
 
-            this.cw.Graphics2DDirectory =
+            this.mCatalog.Graphics2DDirectory =
                 IO.IOManager.IORegistry[IO.CyFileType.Graphics2D].DefaultPaths.GetDefaultPathListItem()
                     .GetSubPath(Brivelin.PrilaZo.GlobalConfig.CatalogPath);
 
-            this.cw.AECDirectory =
+            this.mCatalog.AECDirectory =
                 Brivelin.PrilaZo.GlobalConfig.AECPaths.GetDefaultPathListItem()
                     .GetSubPath(Brivelin.PrilaZo.GlobalConfig.CatalogPath);
         }
@@ -299,13 +299,13 @@ namespace Brivelin.CyApp
 
         void InitializeTabbedMdi()
         {
-            this.cm.TabGroupSettings.MaxTabWidth = 150;
-            this.cm.TabSettings.TabAppearance.TextTrimming = TextTrimming.EllipsisWord;
-            this.cm.SplitterBorderStyle = UIElementBorderStyle.None;
-            this.cm.SplitterWidth = 3;
+            this.mTabbedMdiManager.TabGroupSettings.MaxTabWidth = 150;
+            this.mTabbedMdiManager.TabSettings.TabAppearance.TextTrimming = TextTrimming.EllipsisWord;
+            this.mTabbedMdiManager.SplitterBorderStyle = UIElementBorderStyle.None;
+            this.mTabbedMdiManager.SplitterWidth = 3;
 
             if (this.MainToolbarsManager.Tools[A.MR.L(6020)] is StateButtonTool tabbedTool)
-                this.cm.Enabled = tabbedTool.Checked;
+                this.mTabbedMdiManager.Enabled = tabbedTool.Checked;
         }
 
         void SetToolState(ToolBase tool,

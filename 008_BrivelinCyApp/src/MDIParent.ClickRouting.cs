@@ -118,7 +118,7 @@ namespace Brivelin.CyApp
 
             //MDI View DragDrop Enabled
             co = mdi.Options[A.MR.L(9028), true];
-            if (co != null) co.Value = cm.Enabled;
+            if (co != null) co.Value = mTabbedMdiManager.Enabled;
 
             //Write Recent Used Path
             CyUtil.IO.IOManager.WriteMRUPaths(mdi);

@@ -106,11 +106,6 @@ namespace Brivelin.CyApp
 		private string bj = string.Empty;	// last guide or measure family
 
 		// The readable fields of MDIParent.cs under the names the other parts use.
-		private UltraTabbedMdiManager cm { get { return mTabbedMdiManager; } }
-		private UltraDockManager cn { get { return mDockManager; } }
-		private Catalog cw { get { return mCatalog; } }
-		private DockableControlPane bm { get { return mDockableControlPane; } set { mDockableControlPane = value; } }
-		private CyDocMan.Forms.DrawManager bl { get { return mDrawManager; } set { mDrawManager = value; } }
 		private ListBox cy { get { return mListBox1; } }
 		private TextBox cz { get { return mTextBox1; } }
 		private ListBox dc { get { return mListBox2; } }

@@ -378,7 +378,7 @@ namespace Brivelin.CyApp
             try
             {
                 Application.DocManager.NewDocument();
-                ActivateToolboxItem(bl.documentViewer);
+                ActivateToolboxItem(mDrawManager.documentViewer);
             }
             catch (Exception ex)
             {
@@ -482,14 +482,14 @@ namespace Brivelin.CyApp
                 if (bSet == true)
                 {
                     // Entering tab mode saves each child's form properties in ap, keyed by
-                    // ViewGuid, before cm is enabled.
+                    // ViewGuid, before mTabbedMdiManager is enabled.
                     foreach (Form form in this.MdiChildren)
                     {
                         MDIChild mdiChild = form as MDIChild;
                         if (mdiChild != null)
                             ap.Add(mdiChild.ViewGuid, mdiChild.FormProps.FormProps);
                     }
-                    cm.Enabled = bSet;
+                    mTabbedMdiManager.Enabled = bSet;
                     foreach (Form form in this.MdiChildren)
                     {
                         View3D view = form as View3D;
@@ -498,7 +498,7 @@ namespace Brivelin.CyApp
                             ViewMap3D viewMap = view.ViewMap as ViewMap3D;
                             if (viewMap != null)
                             {
-                                // Each 3D world view is detached and reattached after cm changes,
+                                // Each 3D world view is detached and reattached after mTabbedMdiManager changes,
                                 // so it is bound to the window that now hosts it.
                                 viewMap.DetachWorldViewFromHandle();
                                 viewMap.AttachWorldViewToWindow();
@@ -510,7 +510,7 @@ namespace Brivelin.CyApp
                 {
                     try
                     {
-                        cm.Enabled = bSet;
+                        mTabbedMdiManager.Enabled = bSet;
 
                         foreach (Form form in this.MdiChildren)
                         {

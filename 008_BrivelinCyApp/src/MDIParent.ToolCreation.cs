@@ -774,11 +774,11 @@ namespace Brivelin.CyApp
 				{
 					if( enableMDITabs.Value != null )
 					{
-						cm.Enabled = (bool) enableMDITabs.Value;
+						mTabbedMdiManager.Enabled = (bool) enableMDITabs.Value;
 						StateButtonTool tool = this.MainToolbarsManager.Tools["ViewDocumentTabs"] as StateButtonTool;
 						if( tool != null )
 						{
-							tool.Checked = cm.Enabled;
+							tool.Checked = mTabbedMdiManager.Enabled;
 						}
 					}
 				}

@@ -356,30 +356,30 @@ namespace Brivelin.CyApp
 			try
 			{
 				// The catalog lives in the first dock area; without one there is nothing to do.
-				if(cn.DockAreas.Count == 0)
+				if(mDockManager.DockAreas.Count == 0)
 					return;
 
-				DockAreaPane toolDockArea = cn.DockAreas[0];
+				DockAreaPane toolDockArea = mDockManager.DockAreas[0];
 				if(toolDockArea != null)
 				{
 					#region Undock catalog
-					// Undocking takes out pane 0 only if it hosts the Catalog, and keeps it in bm
+					// Undocking takes out pane 0 only if it hosts the Catalog, and keeps it in mDockableControlPane
 					// so it can be docked again.
 					if(undock)
 					{
 						DockableControlPane catalogPane = toolDockArea.Panes[0] as DockableControlPane;
 						if(catalogPane != null && catalogPane.Control is Catalog)
 						{
-							this.bm = catalogPane;	// Save reference
+							this.mDockableControlPane = catalogPane;	// Save reference
 							toolDockArea.Panes.RemoveAt(0);
 						}
 					}
 					#endregion Undock catalog
 
 					#region Dock catalog
-					// Docking puts bm back at index 0 unless the Catalog is already there, then
-					// clears bm so the pane is inserted only once.
-					if(!undock &&  this.bm != null ) 
+					// Docking puts mDockableControlPane back at index 0 unless the Catalog is already there, then
+					// clears mDockableControlPane so the pane is inserted only once.
+					if(!undock &&  this.mDockableControlPane != null ) 
 					{
 						if(toolDockArea.Panes.Count > 0)
 						{
@@ -388,15 +388,15 @@ namespace Brivelin.CyApp
 							{
 								if (!(dcp.Control is Catalog))
 								{
-									toolDockArea.Panes.Insert(this.bm, 0);
-									this.bm = null;
+									toolDockArea.Panes.Insert(this.mDockableControlPane, 0);
+									this.mDockableControlPane = null;
 								}
 							}
 						}
 						else
 						{
-							int index = toolDockArea.Panes.Add(this.bm);
-							this.bm = null;
+							int index = toolDockArea.Panes.Add(this.mDockableControlPane);
+							this.mDockableControlPane = null;
 						}
 					}
 					#endregion Dock catalog
@@ -412,10 +412,10 @@ namespace Brivelin.CyApp
 		#region AddToolboxItem
 		public void AddToolboxItem(ToolboxItemData itemData)
 		{
-			if(cn.DockAreas.Count == 0 || itemData == null) 
+			if(mDockManager.DockAreas.Count == 0 || itemData == null) 
 				return;
 
-			DockAreaPane toolDockArea = cn.DockAreas[0];
+			DockAreaPane toolDockArea = mDockManager.DockAreas[0];
 			if(toolDockArea != null)
 			{
 				if(itemData.Control != null)
@@ -430,7 +430,7 @@ namespace Brivelin.CyApp
 					if (itemData.Image != null)
 					{
 						// Magenta pixels in the image are treated as transparent.
-						indexImage = this.cn.ImageList.Images.Add(itemData.Image, Color.Magenta);
+						indexImage = this.mDockManager.ImageList.Images.Add(itemData.Image, Color.Magenta);
 					}
 					DockableControlPane dcp = new DockableControlPane(itemData.Key, itemData.Text, itemData.Control);
 					if(indexImage >= 0)
@@ -454,7 +454,7 @@ namespace Brivelin.CyApp
 			DockableControlPane catalogPane = null;
 			// This assumes a first dock area exists; unlike AddToolboxItem, it does not check for
 			// an empty area list.
-			DockAreaPane toolDockArea = this.cn.DockAreas[0];
+			DockAreaPane toolDockArea = this.mDockManager.DockAreas[0];
 			if(toolDockArea != null)
 			{
 				if(control != null)
@@ -504,7 +504,7 @@ namespace Brivelin.CyApp
 		public void RemoveToolboxItem(Control control)
 		{
 			DockableControlPane catalogPane = null;
-			DockAreaPane toolDockArea = cn.DockAreas[0];
+			DockAreaPane toolDockArea = mDockManager.DockAreas[0];
 			if(toolDockArea != null)
 			{
 				if(control != null)

@@ -485,7 +485,7 @@ namespace Brivelin.CyApp
 			{
 				// Exceptions are logged and swallowed, so callers never see a failure to activate
 				// the viewer.
-				ActivateToolboxItem(this.bl);
+				ActivateToolboxItem(this.mDrawManager);
 			}
 			catch( Exception ex )
 			{

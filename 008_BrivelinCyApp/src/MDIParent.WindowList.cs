@@ -146,7 +146,7 @@ namespace Brivelin.CyApp
 
             WindowList_UpdateAdd(e.Document);
             // Brings the drawing manager panel forward each time a document becomes active.
-            ActivateToolboxItem(bl.documentViewer);
+            ActivateToolboxItem(mDrawManager.documentViewer);
 
             if (ActiveMdiChild != null)
             {
@@ -412,8 +412,8 @@ namespace Brivelin.CyApp
                 // the resource is missing it throws, the error is logged and no toolbox item is
                 // added.
                 System.Drawing.Bitmap img = new Bitmap(typeof(MDIParent), A.MR.L(12958));
-                bl = new CyDocMan.Forms.DrawManager();
-                ToolboxItemData t = new ToolboxItemData(bl, toolName, img);
+                mDrawManager = new CyDocMan.Forms.DrawManager();
+                ToolboxItemData t = new ToolboxItemData(mDrawManager, toolName, img);
                 AddToolboxItem(t);
             }
             catch (Exception exStackTrace)

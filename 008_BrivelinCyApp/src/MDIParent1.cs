@@ -197,7 +197,7 @@ namespace Brivelin.CyApp
 		            }
 		        }
 		        bool dockedPaneFocused = false;
-		        DockAreaPane dockArea = cn.DockAreas[0];
+		        DockAreaPane dockArea = mDockManager.DockAreas[0];
 		        if(dockArea != null){
 		            foreach(DockableControlPane pane in dockArea.Panes){
 		                if(pane != null && pane.Control != null && pane.Control.ContainsFocus){
