@@ -106,10 +106,6 @@ namespace Brivelin.CyApp
 		private string bj = string.Empty;	// last guide or measure family
 
 		// The readable fields of MDIParent.cs under the names the other parts use.
-		private ListBox cy { get { return mListBox1; } }
-		private TextBox cz { get { return mTextBox1; } }
-		private ListBox dc { get { return mListBox2; } }
-		private TextBox dd { get { return mTextBox2; } }
 		private ManagedPipe ba { get { return mAEIManagedPipe; } set { mAEIManagedPipe = value; } }
 		private Thread bb { get { return mManagedPipeThread; } set { mManagedPipeThread = value; } }
 		private string bc { get { return mEditedDocumentAuxFilename; } set { mEditedDocumentAuxFilename = value; } }

@@ -858,19 +858,19 @@ namespace Brivelin.CyApp
 
         private void OnTabGroupActivate(object sender, System.EventArgs e)
         {
-            cy.ClearSelected();
+            mListBox1.ClearSelected();
             // When the undo list opens, row 0 is preselected so a click undoes at least one step.
             // An empty list clears the label.
-            if (cy.Items.Count > 0)
+            if (mListBox1.Items.Count > 0)
             {
-                cy.SetSelected(0, true);
-                cz.Text = ResourceHelper.GetString(Util.listBoxSoftKeyUndoID);
+                mListBox1.SetSelected(0, true);
+                mTextBox1.Text = ResourceHelper.GetString(Util.listBoxSoftKeyUndoID);
             }
             else
-                cz.Text = "";
+                mTextBox1.Text = "";
         }
 
-        private void OnTabGroupDeactivate(object sender, System.EventArgs e) { cy.ClearSelected(); }
+        private void OnTabGroupDeactivate(object sender, System.EventArgs e) { mListBox1.ClearSelected(); }
 
         private void OnMouseDown(object sender, System.Windows.Forms.MouseEventArgs e)
         {
@@ -880,7 +880,7 @@ namespace Brivelin.CyApp
             // Left click runs Undo SelectedIndices.Count times on the active foil's document.
             // For example, with 3 rows selected it runs Undo 3 times. The popup is closed
             // afterwards.
-            int iSelectedItems = cy.SelectedIndices.Count;
+            int iSelectedItems = mListBox1.SelectedIndices.Count;
             for (int iLoop = 0; iLoop < iSelectedItems; iLoop++)
                 Brivelin.CyCore.Application.ActiveFoil.Document.DocUndoManager.Undo();
 
@@ -890,26 +890,26 @@ namespace Brivelin.CyApp
 
         private void OnMouseMove(object sender, System.Windows.Forms.MouseEventArgs e)
         {
-            cy.ClearSelected();
+            mListBox1.ClearSelected();
             int iLoop = 0;
             // Rows are selected from the top down to the row under the pointer, so the selection
             // is always a run of rows starting at row 0. If the pointer is below every row, all
             // rows end up selected.
-            while (iLoop < cy.Items.Count)
+            while (iLoop < mListBox1.Items.Count)
             {
-                cy.SetSelected(iLoop, true);
-                if (cy.GetItemRectangle(iLoop).Contains(e.X, e.Y))
+                mListBox1.SetSelected(iLoop, true);
+                if (mListBox1.GetItemRectangle(iLoop).Contains(e.X, e.Y))
                     break;
                 iLoop++;
             }
             // With the pointer on the third row, rows 0 to 2 are selected and the label shows the
             // count template filled with 3. A single selected row shows the plain undo text.
-            if (cy.SelectedItems.Count == 1)
-                cz.Text = ResourceHelper.GetString(Util.listBoxSoftKeyUndoID);
+            if (mListBox1.SelectedItems.Count == 1)
+                mTextBox1.Text = ResourceHelper.GetString(Util.listBoxSoftKeyUndoID);
             else
-                cz.Text = String.Format(
+                mTextBox1.Text = String.Format(
                     ResourceHelper.GetString(Util.UNDO_COUNT_TEXT_TEMPLATE_ID),
-                    cy.SelectedItems.Count,
+                    mListBox1.SelectedItems.Count,
                     ResourceHelper.GetString(Util.UNDO_MANY_ITEM_TEXT_ID));
         }
 

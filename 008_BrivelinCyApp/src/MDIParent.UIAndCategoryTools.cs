@@ -115,9 +115,9 @@ namespace Brivelin.CyApp
 				{
 					foreach(ToolBase tbase in bu.Tools)
 					{
-						// The catalog and GUI entries stay disabled while their lists cy or dc are
+						// The catalog and GUI entries stay disabled while their lists mListBox1 or mListBox2 are
 						// empty, even with documents open.
-						if((tbase.Key==cidCatalog && this.cy.Items.Count==0) || (tbase.Key==cidGui && this.dc.Items.Count==0))
+						if((tbase.Key==cidCatalog && this.mListBox1.Items.Count==0) || (tbase.Key==cidGui && this.mListBox2.Items.Count==0))
 						{
 							L(tbase,true,false,true,false,toolKeys);
 						}

@@ -825,7 +825,7 @@ namespace Brivelin.CyApp
 			{
 				// New entries go to index 0, so the most recent action is always at the top of the
 				// list. A null text adds no entry but still enables the button.
-				this.cy.Items.Insert(0, undoText);
+				this.mListBox1.Items.Insert(0, undoText);
 			}
 
 			this.EnableUndoButton(true);
@@ -839,7 +839,7 @@ namespace Brivelin.CyApp
 		{
 			if (redoText != null)
 			{
-				this.dc.Items.Insert(0, redoText);
+				this.mListBox2.Items.Insert(0, redoText);
 			}
 
 			this.EnableRedoButton(true);
@@ -855,12 +855,12 @@ namespace Brivelin.CyApp
 			// item count.
 			if (index >= 0)
 			{
-				this.cy.Items.RemoveAt(index);
+				this.mListBox1.Items.RemoveAt(index);
 			}
 
 			// The undo button is disabled only when the list becomes empty. It is never re-enabled
 			// here.
-			if (this.cy.Items.Count == 0)
+			if (this.mListBox1.Items.Count == 0)
 			{
 				this.EnableUndoButton(false);
 			}
@@ -874,10 +874,10 @@ namespace Brivelin.CyApp
 		{
 			if (index >= 0)
 			{
-				this.dc.Items.RemoveAt(index);
+				this.mListBox2.Items.RemoveAt(index);
 			}
 
-			if (this.dc.Items.Count == 0)
+			if (this.mListBox2.Items.Count == 0)
 			{
 				this.EnableRedoButton(false);
 			}
@@ -888,7 +888,7 @@ namespace Brivelin.CyApp
 		/// </summary>
 		public void ClearUndoListBox()
 		{
-			this.cy.Items.Clear();
+			this.mListBox1.Items.Clear();
 			this.EnableUndoButton(false);
 		}
 
@@ -897,7 +897,7 @@ namespace Brivelin.CyApp
 		/// </summary>
 		public void ClearRedoListBox()
 		{
-			this.dc.Items.Clear();
+			this.mListBox2.Items.Clear();
 			this.EnableRedoButton(false);
 		}
 

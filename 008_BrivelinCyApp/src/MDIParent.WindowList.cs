@@ -26,13 +26,13 @@ namespace Brivelin.CyApp
         /// </summary>
         private void WaveWindowList_ValueChanged(object sender, EventArgs e)
         {
-            dc.ClearSelected();
-            if (dc.Items.Count > 0)
+            mListBox2.ClearSelected();
+            if (mListBox2.Items.Count > 0)
             {
-                dc.SetSelected(0, true);
-                dd.Text = ResourceHelper.GetString(A.MR.L(12840));
+                mListBox2.SetSelected(0, true);
+                mTextBox2.Text = ResourceHelper.GetString(A.MR.L(12840));
             }
-            else dd.Text = "";
+            else mTextBox2.Text = "";
         }
 
         /// <summary>
@@ -41,7 +41,7 @@ namespace Brivelin.CyApp
         /// </summary>
         private void WaveWindowList_Leave(object sender, EventArgs e)
         {
-            dc.ClearSelected();
+            mListBox2.ClearSelected();
         }
 
         private void WaveWindowList_MouseUp(object sender, MouseEventArgs e)
@@ -51,7 +51,7 @@ namespace Brivelin.CyApp
 
             // Runs Redo once per selected entry, e.g. 2 selected entries give 2 redo steps, then
             // closes the popup that holds the list.
-            for (int count = dc.SelectedIndices.Count, i = 0; i < count; i++)
+            for (int count = mListBox2.SelectedIndices.Count, i = 0; i < count; i++)
             {
                 ((BaseObject)Application.ActiveFoil).Document.DocUndoManager.Redo();
             }
@@ -65,13 +65,13 @@ namespace Brivelin.CyApp
         /// </summary>
         private void WaveWindowList_MouseMove(object sender, MouseEventArgs e)
         {
-            dc.ClearSelected();
+            mListBox2.ClearSelected();
             int index = 0;
-            while (index < dc.Items.Count)
+            while (index < mListBox2.Items.Count)
             {
-                dc.SetSelected(index, true);
+                mListBox2.SetSelected(index, true);
 
-                Rectangle itemRect = dc.GetItemRectangle(index);
+                Rectangle itemRect = mListBox2.GetItemRectangle(index);
                 if (itemRect.Contains(e.X, e.Y))
                     break;
 
@@ -79,14 +79,14 @@ namespace Brivelin.CyApp
             }
             // A single selected entry gets the fixed hint. Otherwise the hint is formatted with
             // the selected count.
-            if (dc.SelectedItems.Count == 1)
+            if (mListBox2.SelectedItems.Count == 1)
             {
-                dd.Text = ResourceHelper.GetString(A.MR.L(12840));
+                mTextBox2.Text = ResourceHelper.GetString(A.MR.L(12840));
             }
             else
             {
-                dd.Text = System.String.Format(
-                    A.MR.L(12794), dc.SelectedItems.Count, ResourceHelper.GetString(A.MR.L(12873)));
+                mTextBox2.Text = System.String.Format(
+                    A.MR.L(12794), mListBox2.SelectedItems.Count, ResourceHelper.GetString(A.MR.L(12873)));
             }
         }
 
