@@ -105,12 +105,6 @@ namespace Brivelin.CyApp
 		private bool bi;		// first layout done
 		private string bj = string.Empty;	// last guide or measure family
 
-		// The readable fields of MDIParent.cs under the names the other parts use.
-		private ManagedPipe ba { get { return mAEIManagedPipe; } set { mAEIManagedPipe = value; } }
-		private Thread bb { get { return mManagedPipeThread; } set { mManagedPipeThread = value; } }
-		private string bc { get { return mEditedDocumentAuxFilename; } set { mEditedDocumentAuxFilename = value; } }
-		private Brivelin.CyCore.Printing.PrintDocument bk { get { return mPrintDocument; } }
-
 		// The names MDIParent.ClickBypass.cs's click handlers use: the modification category menu and its
 		// toolbar (_bypass_this: the checked category's tools), the toolbar of the menu entry
 		// handlers' popups (_menuEntryHandlers, whose popups are plug-in menus: the plug-in menus

@@ -221,7 +221,7 @@ namespace Brivelin.CyApp
 		/// </summary>
 		private void _OpenMDIWinPipeFirstDocument()
 		{
-			string fileName = bc;
+			string fileName = mEditedDocumentAuxFilename;
 			if (!string.IsNullOrEmpty(fileName) && System.IO.File.Exists(fileName))
 				Brivelin.CyCore.Application.DocManager.OpenDocument(fileName);
 		}

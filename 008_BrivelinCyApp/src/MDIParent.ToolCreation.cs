@@ -125,25 +125,25 @@ namespace Brivelin.CyApp
 		{
 			try
 			{
-				ba = new ManagedPipe( "CyStartEventPipe", ManagedPipe.ManagedPipeType.Server,
+				mAEIManagedPipe = new ManagedPipe( "CyStartEventPipe", ManagedPipe.ManagedPipeType.Server,
 					ManagedPipe.BlockingMode.Wait, 4096 );
-				ba.Open();
+				mAEIManagedPipe.Open();
 
 				while( true )
 				{
-					ba.WaitForClientToConnect();
+					mAEIManagedPipe.WaitForClientToConnect();
 					// A received message is stored in a field and handled on the UI thread via
 					// Invoke, because form and document work must not run on this pipe thread.
 					// Invoke blocks until the open finishes, so the next client waits.
-					string msg = ba.Receive();
+					string msg = mAEIManagedPipe.Receive();
 					if( msg != null )
 					{
-						bc = msg;
+						mEditedDocumentAuxFilename = msg;
 						this.Invoke( new MethodInvoker( _OpenMDIWinPipeFirstDocument ) );
 					}
 					// The client is dropped after every message so the same pipe instance can
 					// accept the next launch.
-					ba.DisconnectClient();
+					mAEIManagedPipe.DisconnectClient();
 				}
 			}
 			catch
@@ -155,11 +155,11 @@ namespace Brivelin.CyApp
 		{
 			try
 			{
-				bb = new Thread( new ThreadStart( _CreateMDIWinPipe ) );
+				mManagedPipeThread = new Thread( new ThreadStart( _CreateMDIWinPipe ) );
 				// Background so the blocking wait for a client does not keep the process alive
 				// after the main window closes.
-				bb.IsBackground = true;
-				bb.Start();
+				mManagedPipeThread.IsBackground = true;
+				mManagedPipeThread.Start();
 			}
 			catch
 			{

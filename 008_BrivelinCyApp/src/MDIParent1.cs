@@ -131,8 +131,8 @@ namespace Brivelin.CyApp
 		        return true;
 		    }
 		    if(command == A.MR.L(9363)){
-		        if(view != null && button == MouseButtons.Left && bk != null){
-		            bk.ShowPrintDialog();
+		        if(view != null && button == MouseButtons.Left && mPrintDocument != null){
+		            mPrintDocument.ShowPrintDialog();
 		        }
 		        return true;
 		    }
