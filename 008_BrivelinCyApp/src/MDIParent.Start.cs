@@ -130,16 +130,6 @@ namespace Brivelin.CyApp
 
 		#region Actions ExecuteToolCommand calls
 
-		private void ML() { NewDocument(); }
-		private void PL() { OpenDocument(); }
-		private void T(bool saveAsNew) { SaveDocument(saveAsNew); }
-		private void AL() { OnSaveAllDocuments(); }
-		private void TL() { OnCloseDocument(); }
-		private void HL() { OnNew2d(); }
-		private void QL() { OnNew3d(); }
-		private void UL() { OnNew3dFullscreen(); }
-		private void H(bool tabbed) { BeginTabMode(tabbed); }
-
 		// No file shows what these do: the click only shows and checks the sub-tool (F), or does
 		// nothing further (DL).
 		private void F() { }

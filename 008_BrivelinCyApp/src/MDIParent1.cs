@@ -75,37 +75,37 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(6048)){
 		        if(button == MouseButtons.Left){
-		            ML();
+		            NewDocument();
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(6039)){
 		        if(button == MouseButtons.Left){
-		            PL();
+		            OpenDocument();
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(9242)){
 		        if(button == MouseButtons.Left){
-		            T(false);
+		            SaveDocument(false);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(9251)){
 		        if(button == MouseButtons.Left){
-		            AL();
+		            OnSaveAllDocuments();
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(9262)){
 		        if(button == MouseButtons.Left){
-		            T(true);
+		            SaveDocument(true);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(9275)){
 		        if(button == MouseButtons.Left){
-		            TL();
+		            OnCloseDocument();
 		        }
 		        return true;
 		    }
@@ -357,13 +357,13 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(9706)){
 		        if(button == MouseButtons.Left){
-		            HL();
+		            OnNew2d();
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(9725)){
 		        if(button == MouseButtons.Left){
-		            QL();
+		            OnNew3d();
 		        }
 		        return true;
 		    }
@@ -392,7 +392,7 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(9835)){
 		        if(button == MouseButtons.Left){
-		            UL();
+		            OnNew3dFullscreen();
 		        }
 		        return true;
 		    }
@@ -401,7 +401,7 @@ namespace Brivelin.CyApp
 		        if(button == MouseButtons.Left && stateButton != null){
 		            // Passes the new checked state, not the old one. The tool has already toggled
 		            // when the click arrives.
-		            H(stateButton.Checked);
+		            BeginTabMode(stateButton.Checked);
 		        }
 		        return true;
 		    }
