@@ -97,7 +97,7 @@ namespace Brivelin.CyApp
 				StateButtonTool foilTool = tool as StateButtonTool;
 				if (foilTool != null && foilTool.Checked)
 				{
-					ev(foilTool, MouseButtons.Left);
+					button_ToolValueChanged(foilTool, MouseButtons.Left);
 					return;
 				}
 			}
@@ -116,7 +116,6 @@ namespace Brivelin.CyApp
 		// file makes; the command line files are opened at the start and asked to be saved with
 		// the other documents when the window closes. They change nothing here (README).
 		private void ShowTabGroupHeaders() { }
-		private void ZL() { ShowTabGroupHeaders(); }
 		// A right click on a toolbar tool reaches it from OnBeforeToolbarListDropdown (the tool is the active
 		// one, the toolbar list cancelled, "the right-click behaviour below replaces it"): the click chain
 		// runs with the right button, whose branches hold the tools' right-click actions.

@@ -75,15 +75,6 @@ namespace Brivelin.CyApp
 				ey(e.Tool, MouseButtons.Left);
 		}
 
-		/// <summary>
-		/// First of the chain: a tool marked as not available shows its message and does nothing
-		/// more.
-		/// </summary>
-		private bool ez(ToolBase tool, MouseButtons button)
-		{
-			return HandleFunctionNotAvailable(tool, button);
-		}
-
 		// The rest of the chain: MDIParent.ClickBypass.cs's handlers (category menu, plug-in tools by id, the
 		// cultures menu, plug-in menu entries). The bookkeeping before a click (L) is in no file
 		// and does nothing; after it (M) the toolbars update a handler left open ends (a category
@@ -108,14 +99,6 @@ namespace Brivelin.CyApp
 		private void ShowToolMenu(ToolsData toolData, CategoryToolsData categoryData)
 		{
 			_ButtonToolClick(toolData, categoryData);
-		}
-
-		/// <summary>
-		/// The last of the chain: plug-in and category tools, whose keys are Guids.
-		/// </summary>
-		private void ev(ToolBase tool, MouseButtons button)
-		{
-			button_ToolValueChanged(tool, button);
 		}
 
 		/// <summary>

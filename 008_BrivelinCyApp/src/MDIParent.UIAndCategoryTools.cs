@@ -237,8 +237,8 @@ namespace Brivelin.CyApp
 						this.ce.SharedProps.AppearancesSmall.Appearance.Image = 
 							usable.SharedProps.AppearancesSmall.Appearance.Image;
 						this.ce.SharedProps.Caption = usable.SharedProps.Caption;
-						ZL();
-						ev(usable, MouseButtons.Left);
+						ShowTabGroupHeaders();
+						button_ToolValueChanged(usable, MouseButtons.Left);
 					}
 					#endregion
 				}

@@ -23,11 +23,11 @@ namespace Brivelin.CyApp
 	{
 
 		/// <summary>
-		/// Entry point for every toolbar or menu click. When ez handles the click, nothing else
+		/// Entry point for every toolbar or menu click. When HandleFunctionNotAvailable handles the click, nothing else
 		/// runs, including the L and M bookkeeping calls below.
 		/// </summary>
 		private void ey(ToolBase tool, MouseButtons button){
-		    if(ez(tool, button)){
+		    if(HandleFunctionNotAvailable(tool, button)){
 		        return;
 		    }
 		    IView view = ActiveMdiChild as IView;
@@ -39,7 +39,7 @@ namespace Brivelin.CyApp
 		    // reach the fallback chain, which stops at the first handler that returns true.
 		    if(!ExecuteToolCommand(tool.Key, tool, button, view, document)){
 		        // An early return from any fallback handler also skips the final M(tool, button)
-		        // call. Only a key handled by ExecuteToolCommand or by ev gets it.
+		        // call. Only a key handled by ExecuteToolCommand or by button_ToolValueChanged gets it.
 		        if(ex(tool, button)){
 		            return;
 		        }
@@ -55,7 +55,7 @@ namespace Brivelin.CyApp
 		        if(fa(tool)){
 		            return;
 		        }
-		        ev(tool, button);
+		        button_ToolValueChanged(tool, button);
 		    }
 		    M(tool, button);
 		}
