@@ -119,7 +119,7 @@ namespace Brivelin.CyApp
 		// A right click on a toolbar tool reaches it from OnBeforeToolbarListDropdown (the tool is the active
 		// one, the toolbar list cancelled, "the right-click behaviour below replaces it"): the click chain
 		// runs with the right button, whose branches hold the tools' right-click actions.
-		private void TabGroupsShowHideToggle(ToolBase tool, MouseButtons button) { if (button == MouseButtons.Right) ey(tool, button); }
+		private void TabGroupsShowHideToggle(ToolBase tool, MouseButtons button) { if (button == MouseButtons.Right) HandleToolClick(tool, button); }
 		private object GetActiveTabTool(ToolBase tool) { return null; }
 		private void RegisterCategoryTools() { }
 		private void UpdateSkinColors() { }

@@ -72,7 +72,7 @@ namespace Brivelin.CyApp
 		private void OnToolbarToolClick(object sender, ToolClickEventArgs e)
 		{
 			if (e.Tool != null)
-				ey(e.Tool, MouseButtons.Left);
+				HandleToolClick(e.Tool, MouseButtons.Left);
 		}
 
 		// The rest of the chain: MDIParent.ClickBypass.cs's handlers (category menu, plug-in tools by id, the

@@ -26,7 +26,7 @@ namespace Brivelin.CyApp
 		/// Entry point for every toolbar or menu click. When HandleFunctionNotAvailable handles the click, nothing else
 		/// runs, including the L and M bookkeeping calls below.
 		/// </summary>
-		private void ey(ToolBase tool, MouseButtons button){
+		private void HandleToolClick(ToolBase tool, MouseButtons button){
 		    if(HandleFunctionNotAvailable(tool, button)){
 		        return;
 		    }
@@ -63,12 +63,12 @@ namespace Brivelin.CyApp
 		/// <summary>
 		/// Maps a tool key to its action. A known key always returns true, even when nothing
 		/// happens because the button is wrong or no view is open. That keeps such clicks away from
-		/// the fallback handlers in ey. Group keys re-enter this method with the key of their
+		/// the fallback handlers in HandleToolClick. Group keys re-enter this method with the key of their
 		/// checked sub-tool, keeping the original tool and button. Leaf keys never recurse, so the
 		/// chain ends after one or two hops.
 		/// </summary>
 		private bool ExecuteToolCommand(string command, ToolBase tool, MouseButtons button, IView view, Brivelin.CyCore.Document document){
-		    // These keys are taken without any action so that the fallback chain in ey never sees
+		    // These keys are taken without any action so that the fallback chain in HandleToolClick never sees
 		    // them.
 		    if(command == A.MR.L(9215) || command == A.MR.L(7643) || command == A.MR.L(9327) || command == A.MR.L(9388) || command == A.MR.L(9445) || command == A.MR.L(9479) || command == A.MR.L(7732) || command == A.MR.L(9604) || command == A.MR.L(9685) || command == A.MR.L(9804) || command == A.MR.L(7879) || command == A.MR.L(6296)){
 		        return true;
