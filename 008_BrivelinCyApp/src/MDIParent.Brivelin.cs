@@ -25,7 +25,7 @@ namespace Brivelin.CyApp
 
             try
             {
-                UltraToolbar toolbar = this.bw;
+                UltraToolbar toolbar = this.mView3DToolbar;
                 ToolEnumerator enumerator = toolbar.Tools.GetEnumerator();
 
                 try
@@ -43,7 +43,7 @@ namespace Brivelin.CyApp
 
                 if (enabled && viewMap != null)
                 {
-                    if (this.bw.Tools[A.MR.L(5587)] is PopupMenuTool displayMenu)
+                    if (this.mView3DToolbar.Tools[A.MR.L(5587)] is PopupMenuTool displayMenu)
                     {
                         if (viewMap.DisplayMode == Brivelin.MeltaBex.Public.DisplayMode.Wire)
                         {
@@ -92,12 +92,12 @@ namespace Brivelin.CyApp
                         }
                     }
 
-                    if (this.bw.Tools[A.MR.L(5731)] is StateButtonTool orthoTool)
+                    if (this.mView3DToolbar.Tools[A.MR.L(5731)] is StateButtonTool orthoTool)
                         orthoTool.Checked = viewMap.IsOrtho;
-                    if (this.bw.Tools[A.MR.L(5750)] is StateButtonTool lightsTool)
+                    if (this.mView3DToolbar.Tools[A.MR.L(5750)] is StateButtonTool lightsTool)
                         lightsTool.Checked = viewMap.InternalLightsOn;
 
-                    if (this.bw.Tools[A.MR.L(5779)] is PopupMenuTool backgroundMenu)
+                    if (this.mView3DToolbar.Tools[A.MR.L(5779)] is PopupMenuTool backgroundMenu)
                     {
                         if (viewMap.BackgroundMode == Brivelin.MeltaBex.Public.BackgroundMode.None)
                         {
@@ -176,13 +176,13 @@ namespace Brivelin.CyApp
                 if (eventsEnabled)
                     this.MainToolbarsManager.EventManager.SetEnabled(ToolbarEventIds.ToolValueChanged, false);
 
-                if (this.bu.Tools[A.MR.L(5954)] is StateButtonTool gridTool)
+                if (this.mViewControlToolbar.Tools[A.MR.L(5954)] is StateButtonTool gridTool)
                     gridTool.Checked = Brivelin.CyCore.Application.Settings.Grid.Enabled;
-                if (this.bu.Tools[A.MR.L(5963)] is StateButtonTool snapTool)
+                if (this.mViewControlToolbar.Tools[A.MR.L(5963)] is StateButtonTool snapTool)
                     snapTool.Checked = Brivelin.CyCore.Application.Settings.Snap.Enabled;
-                if (this.bu.Tools[A.MR.L(5972)] is StateButtonTool lineWidthTool)
+                if (this.mViewControlToolbar.Tools[A.MR.L(5972)] is StateButtonTool lineWidthTool)
                     lineWidthTool.Checked = Brivelin.CyCore.Application.Settings.Common.ShowLineWidth;
-                if (this.bu.Tools[A.MR.L(5999)] is StateButtonTool guidesTool)
+                if (this.mViewControlToolbar.Tools[A.MR.L(5999)] is StateButtonTool guidesTool)
                     guidesTool.Checked = Brivelin.CyCore.Application.Settings.Common.ShowGuides;
 
                 this.WL();

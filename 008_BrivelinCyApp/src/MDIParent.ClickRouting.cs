@@ -322,7 +322,7 @@ namespace Brivelin.CyApp
                 if (catToolsData.CategoryTools != null)
                 foreach (Brivelin.CyCore.PlugIn.ToolsData td in catToolsData.CategoryTools)
                 {
-                    var mainTool = bx.Tools[td.ToolID.ToString()];
+                    var mainTool = mCategoryToolsToolbar.Tools[td.ToolID.ToString()];
                     // Tools with no matching toolbar tool are skipped and are not added to the
                     // list.
                     if (mainTool == null) continue;
@@ -397,7 +397,7 @@ namespace Brivelin.CyApp
                     Guid mainToolID = Guid.Empty;
                     if (toolsData != null)
                     {
-                        var pmTool = bx.Tools[toolsData.ToolID.ToString()] as PopupMenuTool;
+                        var pmTool = mCategoryToolsToolbar.Tools[toolsData.ToolID.ToString()] as PopupMenuTool;
                         if (pmTool != null)
                         {
                             foreach (ToolBase item in pmTool.Tools)
@@ -435,7 +435,7 @@ namespace Brivelin.CyApp
                     {
                         if (tData == null) continue;
 
-                        var tdt = bz.Tools[tData.ToolID.ToString()];
+                        var tdt = mMainToolbar.Tools[tData.ToolID.ToString()];
                         if(tdt != null)
                         {
                             tdt.InstanceProps.Visible = DefaultableBoolean.True;
@@ -452,7 +452,7 @@ namespace Brivelin.CyApp
                         Guid mainToolID = Guid.Empty;
                         if (toolsData != null)
                         {
-                            var pmTool = bx.Tools[toolsData.ToolID.ToString()] as PopupMenuTool;
+                            var pmTool = mCategoryToolsToolbar.Tools[toolsData.ToolID.ToString()] as PopupMenuTool;
                             if (pmTool != null)
                             {
                                 foreach (ToolBase item in pmTool.Tools)
@@ -531,7 +531,7 @@ namespace Brivelin.CyApp
                             // still processed.
                             try
                             {
-                                var tdt = bz.Tools[tData.ToolID.ToString()];
+                                var tdt = mMainToolbar.Tools[tData.ToolID.ToString()];
                                 if (tdt != null)
                                 {
                                     tdt.InstanceProps.Visible = DefaultableBoolean.True;
@@ -547,7 +547,7 @@ namespace Brivelin.CyApp
                                 Guid mainToolID = Guid.Empty;
                                 if (toolsData != null)
                                 {
-                                    var mainPmTool = bx.Tools[toolsData.ToolID.ToString()] as PopupMenuTool;
+                                    var mainPmTool = mCategoryToolsToolbar.Tools[toolsData.ToolID.ToString()] as PopupMenuTool;
                                     if (mainPmTool != null)
                                     {
                                         foreach (ToolBase item in mainPmTool.Tools)
@@ -600,7 +600,7 @@ namespace Brivelin.CyApp
 
                         try
                         {
-                            var subTool = bz.Tools[tsData.ToolID.ToString()];
+                            var subTool = mMainToolbar.Tools[tsData.ToolID.ToString()];
                             if (subTool == null) continue;
 
                             subTool.InstanceProps.Visible = DefaultableBoolean.True;

@@ -28,7 +28,7 @@ namespace Brivelin.CyApp
 
 		// The constructor's lookups. The main and 3D toolbars meet ToolbarRemoveTool's and
 		// ToolbarEnableTool's lookups through the same table (Str.Res); the rest stand in with
-		// each member's own name. The modification toolbar (cb) and its category menu (cf) carry
+		// each member's own name. The modification toolbar (mModificationToolbar) and its category menu (cf) carry
 		// the keys _bypass_this compares (MR.L(9112), MR.L(9137)), so its Str.Res(8111) lookup
 		// (GraphicToolList, which no file passes) finds no toolbar.
 		private static readonly string cTOOLBARNAME_MAIN = Str.Res(8094);
@@ -77,15 +77,15 @@ namespace Brivelin.CyApp
 		#region Fields the other parts name
 
 		// Toolbars
-		private UltraToolbar bt;	// menu bar
-		private UltraToolbar bu;	// view control: grid, snap, line width, guides
-		private UltraToolbar bv;	// window
-		private UltraToolbar bw;	// 3D view
-		private UltraToolbar bx;	// tools of the selected category
-		private UltraToolbar bz;	// main: new, open, save, print, edit, zoom and the sub-tools
-		private UltraToolbar ca;	// categories
-		private UltraToolbar cb;	// modification tools: their category menu cf, then the tools
-		private UltraToolbar cc;	// plug-in menus
+		private UltraToolbar mMenuToolbar;	// menu bar
+		private UltraToolbar mViewControlToolbar;	// view control: grid, snap, line width, guides
+		private UltraToolbar mAppViewControlToolbar;	// window
+		private UltraToolbar mView3DToolbar;	// 3D view
+		private UltraToolbar mCategoryToolsToolbar;	// tools of the selected category
+		private UltraToolbar mMainToolbar;	// main: new, open, save, print, edit, zoom and the sub-tools
+		private UltraToolbar mCategoriesToolbar;	// categories
+		private UltraToolbar mModificationToolbar;	// modification tools: their category menu cf, then the tools
+		private UltraToolbar mPlugInMenusToolbar;	// plug-in menus
 		private StateButtonTool cd;	// single view
 		private PopupMenuTool ce;	// category chooser
 		private PopupMenuTool cf;	// modification categories
@@ -108,12 +108,12 @@ namespace Brivelin.CyApp
 		// The names MDIParent.ClickBypass.cs's click handlers use: the modification category menu and its
 		// toolbar (_bypass_this: the checked category's tools), the toolbar of the menu entry
 		// handlers' popups (_menuEntryHandlers, whose popups are plug-in menus: the plug-in menus
-		// toolbar; _bypass_this0 takes every click on that toolbar's own buttons, so it is not bx,
+		// toolbar; _bypass_this0 takes every click on that toolbar's own buttons, so it is not mCategoryToolsToolbar,
 		// whose plug-in tools reach their handlers), and the plug-in entries they look up (filled
 		// by no file).
 		private PopupMenuTool m_popupMenuTool { get { return cf; } }
-		private UltraToolbar m_ultraToolbarTools { get { return cc; } }
-		private UltraToolbar m_ultraToolbarMenus { get { return cb; } }
+		private UltraToolbar m_ultraToolbarTools { get { return mPlugInMenusToolbar; } }
+		private UltraToolbar m_ultraToolbarMenus { get { return mModificationToolbar; } }
 		private readonly List<KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>>> _toolsHandlers = new List<KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>>>();
 		private readonly List<FormExecutionV1> _menuEntryHandlers = new List<FormExecutionV1>();
 		// the tools ToolbarAddTool and MenuebarAddTool placed, by key (AddToolToCollection fills bf)
@@ -180,20 +180,20 @@ namespace Brivelin.CyApp
 			this.MainToolbarsManager.ImageListSmall = this.mToolImageList;
 			this.MainToolbarsManager.ShowFullMenusDelay = 500;
 
-			this.bt = NewToolbar(cTOOLBARNAME_MENU, 0);
-			this.bt.IsMainMenuBar = true;
+			this.mMenuToolbar = NewToolbar(cTOOLBARNAME_MENU, 0);
+			this.mMenuToolbar.IsMainMenuBar = true;
 			UltraToolbar standard = NewToolbar(cTOOLBARNAME_STANDARD, 1);
-			this.bz = NewToolbar(cTOOLBARNAME_MAIN, 5);
-			this.bu = NewToolbar(cTOOLBARNAME_VIEW_CONTROL, 2);
-			this.bw = NewToolbar(cTOOLBARNAME_3D, 2);
-			this.bv = NewToolbar(cTOOLBARNAME_APP_VIEW_CONTROL, 3);
-			this.ca = NewToolbar(A.MR.L(9105), 3);
-			this.bx = NewToolbar(A.MR.L(9061), 3);
-			this.cb = NewToolbar(cTOOLBARNAME_GRAPHIC, 4);
-			this.cc = NewToolbar(cTOOLBARNAME_PLUGIN_MENUS, 4);
+			this.mMainToolbar = NewToolbar(cTOOLBARNAME_MAIN, 5);
+			this.mViewControlToolbar = NewToolbar(cTOOLBARNAME_VIEW_CONTROL, 2);
+			this.mView3DToolbar = NewToolbar(cTOOLBARNAME_3D, 2);
+			this.mAppViewControlToolbar = NewToolbar(cTOOLBARNAME_APP_VIEW_CONTROL, 3);
+			this.mCategoriesToolbar = NewToolbar(A.MR.L(9105), 3);
+			this.mCategoryToolsToolbar = NewToolbar(A.MR.L(9061), 3);
+			this.mModificationToolbar = NewToolbar(cTOOLBARNAME_GRAPHIC, 4);
+			this.mPlugInMenusToolbar = NewToolbar(cTOOLBARNAME_PLUGIN_MENUS, 4);
 
 			// File
-			PopupMenuTool file = Popup(9215, this.bt);
+			PopupMenuTool file = Popup(9215, this.mMenuToolbar);
 			Add(file, Button(6048), Button(6039), Button(9242), Button(9262), Button(9251), Button(9275));
 			Add(file, Button(9290), Button(11860));	// view as picture: a 2D view's bitmap, a 3D view's render (not on the 3D toolbar, which a 2D view disables)
 			// the plug-ins' import entries go into this pop-up (AddPlugInMenuEntry looks it up by the same name)
@@ -211,7 +211,7 @@ namespace Brivelin.CyApp
 			Add(file, recent, Button(6055), Button(6074));
 
 			// Edit
-			PopupMenuTool edit = Popup(9327, this.bt);
+			PopupMenuTool edit = Popup(9327, this.mMenuToolbar);
 			Add(edit, Button(6278), Button(6287), Button(9405), Button(9412), Button(9421), Button(9432));
 			Button(9432).SharedProps.Shortcut = Shortcut.Del;	// the Delete key (ExecuteToolCommand's branch keeps it from docked panes)
 			PopupMenuTool modify = Popup(7643, null);
@@ -222,14 +222,14 @@ namespace Brivelin.CyApp
 			Add(edit, modify, order, Button(7301), Button(7326), Button(7355));
 
 			// View
-			PopupMenuTool viewMenu = Popup(9388, this.bt);
+			PopupMenuTool viewMenu = Popup(9388, this.mMenuToolbar);
 			PopupMenuTool zoom = Popup(9445, null);
 			Add(zoom, Button(9496), Button(9513), Button(9526), Button(9541), Button(9556));
 			Add(viewMenu, zoom, State(6083, true), State(9462, false), Button(9706), Button(9725), Button(9835),
 				Button(10044), Button(12005));
 
 			// Draw aids: measuring, guides, measures, sections, texts
-			PopupMenuTool aids = Popup(9479, this.bt);
+			PopupMenuTool aids = Popup(9479, this.mMenuToolbar);
 			PopupMenuTool guides = Popup(10148, null);
 			Add(guides, State(10161, true), State(10180, false), State(10353, false), State(10399, false),
 				State(10608, false), State(10732, false));
@@ -241,7 +241,7 @@ namespace Brivelin.CyApp
 			Add(aids, Button(10057), guides, measures, Button(9744), texts);
 
 			// Extras: settings, visual settings, hatches, user configuration, language
-			PopupMenuTool extras = Popup(9604, this.bt);
+			PopupMenuTool extras = Popup(9604, this.mMenuToolbar);
 			PopupMenuTool cultures = new PopupMenuTool(A.MR.L(4660));
 			cultures.SharedProps.Caption = ResourceHelper.GetString(A.MR.L(4660));
 			this.MainToolbarsManager.Tools.Add(cultures);
@@ -262,21 +262,21 @@ namespace Brivelin.CyApp
 			this.ck.SharedProps.ToolTipText = ResourceHelper.GetString(Util.CAMERA_VIEW_ID);
 			this.ck.ValueList = new ValueList();
 			this.MainToolbarsManager.Tools.Add(this.ck);
-			Add(this.bw, display, State(5731, false), State(5750, true), background, this.ck, Button(11783),
+			Add(this.mView3DToolbar, display, State(5731, false), State(5750, true), background, this.ck, Button(11783),
 				Button(11883), Button(11812), Button(11829), Button(11920), Button(11951), Button(11980));
 
 			// Window
-			PopupMenuTool window = Popup(9804, this.bt);
+			PopupMenuTool window = Popup(9804, this.mMenuToolbar);
 			Add(window, State(6020, false), Button(9878), Button(9921), Button(9954), Button(10001));
-			Add(this.bv, State(6020, false), Button(9921), Button(9954), Button(10001));
+			Add(this.mAppViewControlToolbar, State(6020, false), Button(9921), Button(9954), Button(10001));
 			// the tab-info toggle UpdateToolsVisibility enables for 2D views (keyed as it looks it up)
 			StateButtonTool tabInfo = new StateButtonTool(Util.LocalSVRM(Util.TAB_INFO_ID));
 			tabInfo.SharedProps.Caption = ResourceHelper.GetString(Util.TAB_INFO_ID);
 			this.MainToolbarsManager.Tools.Add(tabInfo);
-			Add(this.bv, tabInfo);
+			Add(this.mAppViewControlToolbar, tabInfo);
 
 			// Help
-			PopupMenuTool help = Popup(6296, this.bt);
+			PopupMenuTool help = Popup(6296, this.mMenuToolbar);
 			Add(help, Button(6142), Button(6165), Button(6184), Button(6201));
 
 			// the standard toolbar (new, open, save, print, edit, undo and redo lists, zoom), and the
@@ -299,12 +299,12 @@ namespace Brivelin.CyApp
 			foreach (int id in subTools)
 			{
 				StateButtonTool subTool = State(id, false);
-				this.bz.Tools.AddTool(subTool.Key);
-				this.bz.Tools[subTool.Key].InstanceProps.Visible = DefaultableBoolean.False;
+				this.mMainToolbar.Tools.AddTool(subTool.Key);
+				this.mMainToolbar.Tools[subTool.Key].InstanceProps.Visible = DefaultableBoolean.False;
 			}
 
 			// view control
-			Add(this.bu, State(5954, false), State(5963, false), State(5972, false), State(5999, false));
+			Add(this.mViewControlToolbar, State(5954, false), State(5963, false), State(5972, false), State(5999, false));
 
 			// categories, their chooser, the single-view tool and the foils
 			this.ce = new PopupMenuTool(Util.LocalSVRM(Util.CATEGORY_ID));
@@ -316,8 +316,8 @@ namespace Brivelin.CyApp
 			this.cf = new PopupMenuTool(cTOOLNAME_FOIL_MENU);
 			this.cf.SharedProps.Caption = ResourceHelper.GetString(cTOOLNAME_FOIL_MENU);
 			this.MainToolbarsManager.Tools.Add(this.cf);
-			Add(this.bx, this.ce);	// ca holds only the category tools (their keys are Guids, UpdateUI selects its first)
-			Add(this.cb, this.cf);	// first on cb, which _HideLastItemThatInsterted2 keeps shown
+			Add(this.mCategoryToolsToolbar, this.ce);	// mCategoriesToolbar holds only the category tools (their keys are Guids, UpdateUI selects its first)
+			Add(this.mModificationToolbar, this.cf);	// first on mModificationToolbar, which _HideLastItemThatInsterted2 keeps shown
 
 			this.MainToolbarsManager.ToolClick += new Infragistics.Win.UltraWinToolbars.ToolClickEventHandler(this.OnToolbarToolClick);
 			this.MainToolbarsManager.BeforeToolbarListDropdown += new BeforeToolbarListDropdownEventHandler(this.OnBeforeToolbarListDropdown);

@@ -49,16 +49,16 @@ namespace Brivelin.CyApp
                 // back on on every exit path.
                 MainToolbarsManager.EventManager.SetEnabled(ToolbarEventIds.AfterToolCloseup, false);
 
-                // A category-toolbar activation is mirrored onto bx, and the tool's small image
+                // A category-toolbar activation is mirrored onto mCategoryToolsToolbar, and the tool's small image
                 // and caption are copied to ce.
-                UltraWinToolbars.UltraToolbar owningToolbar = ca;
+                UltraWinToolbars.UltraToolbar owningToolbar = mCategoriesToolbar;
                 if (owningToolbar != null)
                 {
                     switch (owningToolbar.Key)
                     {
                         case "uToolbarCategory":
                             ExecuteItemClick(tool, owningToolbar, false);
-                            ExecuteItemClick(tool, bx, false);
+                            ExecuteItemClick(tool, mCategoryToolsToolbar, false);
 
                             //copy all the elements that we're interested in
                             ce.SharedProps.AppearancesSmall.Appearance.Image = tool.SharedProps.AppearancesSmall.Appearance.Image;
@@ -71,16 +71,16 @@ namespace Brivelin.CyApp
                     }
                 }
 
-                // A platform-toolbar activation is mirrored onto cb. The key tests are exact
+                // A platform-toolbar activation is mirrored onto mModificationToolbar. The key tests are exact
                 // string matches on the toolbar keys.
-                owningToolbar = bx;
+                owningToolbar = mCategoryToolsToolbar;
                 if (owningToolbar != null)
                 {
                     switch (owningToolbar.Key)
                     {
                         case "uToolbarPlatform":
                             ExecuteItemClick(tool, owningToolbar, false);
-                            ExecuteItemClick(tool, cb, false);
+                            ExecuteItemClick(tool, mModificationToolbar, false);
                             ShowTabGroupHeaders();
                             break;
                         default:
@@ -125,13 +125,13 @@ namespace Brivelin.CyApp
 
                 MainToolbarsManager.EventManager.SetEnabled(ToolbarEventIds.AfterToolCloseup, false);
 
-                // The tab-info tool acts like a radio button. Every state button on bx is
+                // The tab-info tool acts like a radio button. Every state button on mCategoryToolsToolbar is
                 // unchecked, the headers are refreshed, then only the clicked tool is checked.
                 if (e.Tool.Key == Util.LocalSVRM(Util.TAB_INFO_ID))
                 {
                     MultiTabInfoOff();
 
-                    foreach (UltraWinToolbars.ToolBase tool in ((UltraWinToolbars.ToolsCollectionBase)bx.Tools))
+                    foreach (UltraWinToolbars.ToolBase tool in ((UltraWinToolbars.ToolsCollectionBase)mCategoryToolsToolbar.Tools))
                     {
                         UltraWinToolbars.StateButtonTool button_tool5 = tool as UltraWinToolbars.StateButtonTool;
                         if (button_tool5 != null)
@@ -149,7 +149,7 @@ namespace Brivelin.CyApp
                 {
                     // turn the hide tab info button to off
                     UltraWinToolbars.StateButtonTool hide_tabinfo_tool
-                        = bv.Tools[Util.LocalSVRM(Util.TAB_INFO_ID)] as UltraWinToolbars.StateButtonTool;
+                        = mAppViewControlToolbar.Tools[Util.LocalSVRM(Util.TAB_INFO_ID)] as UltraWinToolbars.StateButtonTool;
                     if (hide_tabinfo_tool != null)
                     {
                         if (hide_tabinfo_tool.Checked == true)
@@ -182,7 +182,7 @@ namespace Brivelin.CyApp
                     {
                         case "uToolbarPlatform":
                             ExecuteItemClick(tool1, ultra_tool_bar, false);
-                            ExecuteItemClick(tool1, cb, false);
+                            ExecuteItemClick(tool1, mModificationToolbar, false);
                             ShowTabGroupHeaders();
                             break;
 
@@ -212,7 +212,7 @@ namespace Brivelin.CyApp
 
                         case "uToolbarCategory":
                             ExecuteItemClick(tool1, ultra_tool_bar, false);
-                            ExecuteItemClick(tool1, bx, false);
+                            ExecuteItemClick(tool1, mCategoryToolsToolbar, false);
 
                             //copy all the elements that we're interested in
                             ce.SharedProps.AppearancesSmall.Appearance.Image = tool1.SharedProps.AppearancesSmall.Appearance.Image;
@@ -223,7 +223,7 @@ namespace Brivelin.CyApp
 
                         case "uToolbarFoil":
                             ExecuteItemClick(tool1, ultra_tool_bar, false);
-                            ExecuteItemClick(tool1, bx, false);
+                            ExecuteItemClick(tool1, mCategoryToolsToolbar, false);
 
                             ShowTabGroupHeaders();
 
@@ -574,13 +574,13 @@ namespace Brivelin.CyApp
             // visible tools, so plugin-added tools are counted.
             ToolbarHelper.RegisterFoilCategoryTools(MainToolbarsManager.Tools);
 
-            HandlePlugInToolbarPersistenceAndVisibility(bt);
-            HandlePlugInToolbarPersistenceAndVisibility(bu);
-            HandlePlugInToolbarPersistenceAndVisibility(bv);
-            HandlePlugInToolbarPersistenceAndVisibility(bw);
-            HandlePlugInToolbarPersistenceAndVisibility(ca);
-            HandlePlugInToolbarPersistenceAndVisibility(cb);
-            HandlePlugInToolbarPersistenceAndVisibility(cc);
+            HandlePlugInToolbarPersistenceAndVisibility(mMenuToolbar);
+            HandlePlugInToolbarPersistenceAndVisibility(mViewControlToolbar);
+            HandlePlugInToolbarPersistenceAndVisibility(mAppViewControlToolbar);
+            HandlePlugInToolbarPersistenceAndVisibility(mView3DToolbar);
+            HandlePlugInToolbarPersistenceAndVisibility(mCategoriesToolbar);
+            HandlePlugInToolbarPersistenceAndVisibility(mModificationToolbar);
+            HandlePlugInToolbarPersistenceAndVisibility(mPlugInMenusToolbar);
 
             UpdateSkinColors();
 
@@ -700,7 +700,7 @@ namespace Brivelin.CyApp
         private void UpdateScrubToolChecked()
         {
             UltraWinToolbars.StateButtonTool toolScrub =
-                bu.Tools[Util.LocalSVRM(Util.SCRUB_TIME_ID)] as UltraWinToolbars.StateButtonTool;
+                mViewControlToolbar.Tools[Util.LocalSVRM(Util.SCRUB_TIME_ID)] as UltraWinToolbars.StateButtonTool;
             if (toolScrub == null)
                 return;
 
@@ -718,7 +718,7 @@ namespace Brivelin.CyApp
         private void UpdateToolsVisibility(object sender, System.EventArgs e)
         {
             View3D view3D = ActiveMdiChild as View3D;
-            UltraWinToolbars.ToolsCollection tools = bv.Tools;
+            UltraWinToolbars.ToolsCollection tools = mAppViewControlToolbar.Tools;
             UltraWinToolbars.ToolBase tabInfoTool = tools[Util.LocalSVRM(Util.TAB_INFO_ID)];
 
             // A 3D child disables tab info and enables the camera popup. A 2D child does the
@@ -730,7 +730,7 @@ namespace Brivelin.CyApp
 
                 tabInfoTool.SharedProps.Enabled = false;
 
-                UltraWinToolbars.PopupMenuTool uToolbarViewMenu = bt.Tools[Util.LocalSVRM(Util.VIEW_ID)] as UltraWinToolbars.PopupMenuTool;
+                UltraWinToolbars.PopupMenuTool uToolbarViewMenu = mMenuToolbar.Tools[Util.LocalSVRM(Util.VIEW_ID)] as UltraWinToolbars.PopupMenuTool;
                 if (uToolbarViewMenu != null)
                 {
                     UltraWinToolbars.PopupMenuTool camera_menu =
@@ -749,7 +749,7 @@ namespace Brivelin.CyApp
                     SetCurrentViewToggles(false, null);
                     tabInfoTool.SharedProps.Enabled = true;
 
-                    UltraWinToolbars.PopupMenuTool uToolbarViewMenu = bt.Tools[Util.LocalSVRM(Util.VIEW_ID)] as UltraWinToolbars.PopupMenuTool;
+                    UltraWinToolbars.PopupMenuTool uToolbarViewMenu = mMenuToolbar.Tools[Util.LocalSVRM(Util.VIEW_ID)] as UltraWinToolbars.PopupMenuTool;
                     if (uToolbarViewMenu != null)
                     {
                         UltraWinToolbars.PopupMenuTool camera_menu =

@@ -28,7 +28,7 @@ namespace Brivelin.CyApp
 			{
 				if (subToolData == null)
 					continue;
-				ToolBase subTool = bz.Tools[subToolData.ToolID.ToString()];
+				ToolBase subTool = mMainToolbar.Tools[subToolData.ToolID.ToString()];
 				if (subTool == null)
 					continue;
 				subTool.InstanceProps.Visible = DefaultableBoolean.True;
@@ -60,7 +60,7 @@ namespace Brivelin.CyApp
 		/// </summary>
 		private void ResetModificationToolbarButtons()
 		{
-			foreach (ToolBase tool in cb.Tools)
+			foreach (ToolBase tool in mModificationToolbar.Tools)
 			{
 				StateButtonTool stateTool = tool as StateButtonTool;
 				if (stateTool != null && stateTool.Checked)
@@ -82,7 +82,7 @@ namespace Brivelin.CyApp
 		/// </summary>
 		private void MultiTabInfoOff()
 		{
-			StateButtonTool tabInfoTool = bv.Tools[Util.LocalSVRM(Util.TAB_INFO_ID)] as StateButtonTool;
+			StateButtonTool tabInfoTool = mAppViewControlToolbar.Tools[Util.LocalSVRM(Util.TAB_INFO_ID)] as StateButtonTool;
 			if (tabInfoTool != null && tabInfoTool.Checked)
 				tabInfoTool.Checked = false;
 		}
@@ -108,7 +108,7 @@ namespace Brivelin.CyApp
 		/// </summary>
 		private void MainToolsShowHide()
 		{
-			HandlePlugInToolbarPersistenceAndVisibility(bz);
+			HandlePlugInToolbarPersistenceAndVisibility(mMainToolbar);
 		}
 
 		// The tab-group, skin, HTML and MGL toolbar helpers below belong to a version of the window

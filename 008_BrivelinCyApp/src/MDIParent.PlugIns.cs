@@ -115,7 +115,7 @@ namespace Brivelin.CyApp
                 if (!MainToolbarsManager.Tools.Exists(tool.Key))
                 {
                     MainToolbarsManager.Tools.Add(tool);
-                    this.bz.Tools.AddTool(tool.Key);
+                    this.mMainToolbar.Tools.AddTool(tool.Key);
                 }
             }
             catch (Exception ex)
@@ -140,7 +140,7 @@ namespace Brivelin.CyApp
                 ToolBase tool = this.MainToolbarsManager.Tools[s];
                 if (tool != null)
                 {
-                    this.bz.Tools.Remove(tool);
+                    this.mMainToolbar.Tools.Remove(tool);
                     this.MainToolbarsManager.Tools.Remove(tool);
                 }
             }
@@ -168,7 +168,7 @@ namespace Brivelin.CyApp
                 {
                     MainToolbarsManager.BeginUpdate();
                 }
-                foreach (ToolBase toolBase in this.bz.Tools)
+                foreach (ToolBase toolBase in this.mMainToolbar.Tools)
                 {
                     if (toolBase.Key == MyResources.GetString("MDIParent_ToolBase_Move"))
                     {
@@ -292,12 +292,12 @@ namespace Brivelin.CyApp
                 MainToolbarsManager.EventManager.SetEnabled(ToolbarEventIds.ToolClick, false);
 
                 ClearStateButtonToolGroup();
-                MakeToolActiveAndVisible(this.cd, this.bx, false);
+                MakeToolActiveAndVisible(this.cd, this.mCategoryToolsToolbar, false);
 
                 ResetModificationToolbarButtons();
 
                 // activate application modification button:
-                foreach (ToolBase tB in this.bz.Tools)
+                foreach (ToolBase tB in this.mMainToolbar.Tools)
                 {
                     if (tB.Key == MyResources.GetString("MDIParentForm_ApplicationModification")) // Application modification
                     {
@@ -365,7 +365,7 @@ namespace Brivelin.CyApp
                     }
                     this.au.Add(menuEntry.Key, menuEntry);
 
-                    PopupMenuTool tempTool = this.bt.Tools[A.MR.L(9215)] as PopupMenuTool;	// the File menu, keyed as the designer makes it
+                    PopupMenuTool tempTool = this.mMenuToolbar.Tools[A.MR.L(9215)] as PopupMenuTool;	// the File menu, keyed as the designer makes it
                     if (tempTool != null && ((int)menuEntry.SubCategory) == 110)
                     {
                         PopupMenuTool importTool = tempTool.Tools[MyResources.GetString("MDIParent_Import")] as PopupMenuTool;
@@ -387,7 +387,7 @@ namespace Brivelin.CyApp
                     }
                     this.av.Add(menuEntry.Key, menuEntry);
 
-                    PopupMenuTool analysisTool = this.bt.Tools[MyResources.GetString("MDIParentForm_ToolBase_ANALYSIS")] as PopupMenuTool;
+                    PopupMenuTool analysisTool = this.mMenuToolbar.Tools[MyResources.GetString("MDIParentForm_ToolBase_ANALYSIS")] as PopupMenuTool;
                     if (analysisTool != null && ((int)menuEntry.SubCategory) == 400)
                     {
                         popupTool = analysisTool;
@@ -406,7 +406,7 @@ namespace Brivelin.CyApp
 
                     this.aw.Add(menuEntry.Key, menuEntry);
 
-                    PopupMenuTool intervalMenu = this.bt.Tools[MyResources.GetString("MDIParentForm_ToolBase_INTERVAL")] as PopupMenuTool;
+                    PopupMenuTool intervalMenu = this.mMenuToolbar.Tools[MyResources.GetString("MDIParentForm_ToolBase_INTERVAL")] as PopupMenuTool;
                     if (intervalMenu != null)
                     {
                         if (((int)menuEntry.SubCategory) == 610 || ((int)menuEntry.SubCategory) == 611)
@@ -457,7 +457,7 @@ namespace Brivelin.CyApp
                     }
                     this.ax.Add(menuEntry.Key, menuEntry);
 
-                    PopupMenuTool wizardTool = this.bt.Tools[MyResources.GetString("MDIParentForm_ToolBase_WIZARD")] as PopupMenuTool;
+                    PopupMenuTool wizardTool = this.mMenuToolbar.Tools[MyResources.GetString("MDIParentForm_ToolBase_WIZARD")] as PopupMenuTool;
                     if (wizardTool != null && ((int)menuEntry.SubCategory) == 710)
                     {
                         PopupMenuTool tempWizardTool = wizardTool.Tools[MyResources.GetString("MDIParent_Wizards")] as PopupMenuTool;
@@ -479,7 +479,7 @@ namespace Brivelin.CyApp
                     }
                     this.ay.Add(menuEntry.Key, menuEntry);
 
-                    PopupMenuTool helpTool = this.bt.Tools[A.MR.L(6296)] as PopupMenuTool;	// the Help menu, keyed as the designer makes it
+                    PopupMenuTool helpTool = this.mMenuToolbar.Tools[A.MR.L(6296)] as PopupMenuTool;	// the Help menu, keyed as the designer makes it
                     if (helpTool != null && menuEntry.SubCategory == SubMenuCategories.PlugInHelp)
                     {
                         popupTool = helpTool;
@@ -594,8 +594,8 @@ namespace Brivelin.CyApp
                 newTool.SharedProps.DisplayStyle = Infragistics.Win.UltraWinToolbars.ToolDisplayStyle.ImageAndText;
             }
             this.MainToolbarsManager.Tools.Add(newTool);
-            this.cb.Tools.AddTool(newTool.Key);
-            this.cb.Tools[newTool.Key].InstanceProps.Visible = Infragistics.Win.DefaultableBoolean.False;
+            this.mModificationToolbar.Tools.AddTool(newTool.Key);
+            this.mModificationToolbar.Tools[newTool.Key].InstanceProps.Visible = Infragistics.Win.DefaultableBoolean.False;
 
             docBarModifications.Add(new KeyValuePair<ToolBase, ToolsData>(newTool, tool));
 
@@ -697,7 +697,7 @@ namespace Brivelin.CyApp
                 }
                 else if (toolBar == ApplicationToolbars.Window)
                 {
-                    toolbar = bv;	// the window toolbar (the core's graphics and perspective view tools)
+                    toolbar = mAppViewControlToolbar;	// the window toolbar (the core's graphics and perspective view tools)
                 }
                 if (toolbar == null)
                 {

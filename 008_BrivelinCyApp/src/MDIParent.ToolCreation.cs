@@ -295,14 +295,14 @@ namespace Brivelin.CyApp
 			MainToolbarsManager.Tools.Add( currentTool );
 
 			ToolBase tb;
-			tb = bx.Tools.AddTool( currentTool.Key );
+			tb = mCategoryToolsToolbar.Tools.AddTool( currentTool.Key );
 			if( toolsEntry.ToolBarSetting == eToolBarSetting.invisible )
 			{
 				A.ToolBarSettingsApplier.ApplySetting( toolsEntry.ToolID.ToString(), toolsEntry.ToolBarSetting, MainToolbarsManager.Tools );
 			}
 			// The instance on the toolbar starts hidden; it is shown later when the owning
 			// category becomes active.
-			ToolBase tbb = bx.Tools[currentTool.Key];
+			ToolBase tbb = mCategoryToolsToolbar.Tools[currentTool.Key];
 			tbb.InstanceProps.Visible = DefaultableBoolean.False;
 			tbb.InstanceProps.IsFirstInGroup = toolsEntry.FirstInGroup;
 
@@ -522,7 +522,7 @@ namespace Brivelin.CyApp
 				if( !MainToolbarsManager.Tools.Exists( currentHowTool.Key ) )
 				{
 					int index = MainToolbarsManager.Tools.Add( currentHowTool );
-					ToolBase tb = bz.Tools.AddTool( currentHowTool.Key );
+					ToolBase tb = mMainToolbar.Tools.AddTool( currentHowTool.Key );
 					if( toolsEntry.ToolBarSetting == eToolBarSetting.invisible )
 					{
 						A.ToolBarSettingsApplier.ApplySetting( toolsEntry.ToolID.ToString(), toolsEntry.ToolBarSetting, MainToolbarsManager.Tools );
@@ -565,9 +565,9 @@ namespace Brivelin.CyApp
 		private void _HideLastItemThatInsterted2()
 		{
 			// Starts at 1 so the first tool on that toolbar stays visible.
-			for( int i = 1; i < cb.Tools.Count; i++ )
+			for( int i = 1; i < mModificationToolbar.Tools.Count; i++ )
 			{
-				cb.Tools[i].InstanceProps.Visible = DefaultableBoolean.False;
+				mModificationToolbar.Tools[i].InstanceProps.Visible = DefaultableBoolean.False;
 			}
 		}
 

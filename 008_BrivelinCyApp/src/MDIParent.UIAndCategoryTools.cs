@@ -58,9 +58,9 @@ namespace Brivelin.CyApp
 
 				if (!haveDevs)
 				{
-					// With no documents the tool cd is cleared in both the ca and bx groups and
+					// With no documents the tool cd is cleared in both the mCategoriesToolbar and mCategoryToolsToolbar groups and
 					// unchecked.
-					L(this.cd, this.bx, false);
+					L(this.cd, this.mCategoryToolsToolbar, false);
 					this.cd.Checked = false;
 				}
 
@@ -102,18 +102,18 @@ namespace Brivelin.CyApp
 				#region File menu items
 				// Each menu is optional; a null menu is skipped so the remaining menus still get
 				// updated.
-				if(bt!=null)
+				if(mMenuToolbar!=null)
 				{
-					foreach(ToolBase tbase in bt.Tools)
+					foreach(ToolBase tbase in mMenuToolbar.Tools)
 					{
 						L(tbase,false,haveDevs,true,false,toolKeys);
 					}
 				}
 				#endregion
 				#region View menu items
-				if(bu!=null)
+				if(mViewControlToolbar!=null)
 				{
-					foreach(ToolBase tbase in bu.Tools)
+					foreach(ToolBase tbase in mViewControlToolbar.Tools)
 					{
 						// The catalog and GUI entries stay disabled while their lists mListBox1 or mListBox2 are
 						// empty, even with documents open.
@@ -131,22 +131,22 @@ namespace Brivelin.CyApp
 				}
 				#endregion
 				#region Window menu items
-				if(bv != null)
+				if(mAppViewControlToolbar != null)
 				{
-					foreach(ToolBase tbase in bv.Tools )
+					foreach(ToolBase tbase in mAppViewControlToolbar.Tools )
 					{
 						L(tbase, true, haveDevs, true, false, null);
 					}
 				}
 				#endregion
 				#region Tools menu items
-				if(bx!=null)
+				if(mCategoryToolsToolbar!=null)
 				{
 					// In the Tools menu only Reports is whitelisted when no document is open.
 					ArrayList scaleToolKeys = new ArrayList();
 					if(!haveDevs)
 						scaleToolKeys.Add(cidTools_Reports);
-					foreach(ToolBase tbase in bx.Tools)
+					foreach(ToolBase tbase in mCategoryToolsToolbar.Tools)
 					{
 						L(tbase,true,haveDevs,true,true,scaleToolKeys);
 					}
@@ -154,9 +154,9 @@ namespace Brivelin.CyApp
 				#endregion
 
 				#region Standard New-Open, Save, Print and Help toolbar
-				if(bz!=null)
+				if(mMainToolbar!=null)
 				{
-					foreach(ToolBase tbase in bz.Tools)
+					foreach(ToolBase tbase in mMainToolbar.Tools)
 					{
 						L(tbase,true,haveDevs,false,true,null);
 					}
@@ -182,7 +182,7 @@ namespace Brivelin.CyApp
 				}
 
 				#region Dev Category Tool
-				if(ca!=null)
+				if(mCategoriesToolbar!=null)
 				{
 					#region Get list of All View keys
 					ArrayList keyDev = new ArrayList();
@@ -206,7 +206,7 @@ namespace Brivelin.CyApp
 					}
 					#endregion List of All View Keys
 
-					foreach(ToolBase tbase in ca.Tools)
+					foreach(ToolBase tbase in mCategoriesToolbar.Tools)
 					{
 						L(tbase, true, haveDevs, true, true, keyDev);
 					}
@@ -214,24 +214,24 @@ namespace Brivelin.CyApp
 					#region Make first category selected
 					ToolBase usable = null;
 					// Selection prefers the first enabled category when there are no documents,
-					// else falls back to the first category tool; an empty ca selects nothing.
+					// else falls back to the first category tool; an empty mCategoriesToolbar selects nothing.
 					if(!haveDevs && (keyDev.Count > 0))
 					{
-						usable = this.ca.Tools[keyDev[0] as string];
+						usable = this.mCategoriesToolbar.Tools[keyDev[0] as string];
 					}
 			
 					if(usable == null )
 					{
-						if( this.ca.Tools.Count > 0 )
+						if( this.mCategoriesToolbar.Tools.Count > 0 )
 						{
-							usable = this.ca.Tools[0];
+							usable = this.mCategoriesToolbar.Tools[0];
 						}
 					}
 					if (usable != null)
 					{
-						L(usable, this.ca, false);
+						L(usable, this.mCategoriesToolbar, false);
 
-						L(usable, this.bx, false);
+						L(usable, this.mCategoryToolsToolbar, false);
 
 						// The popup tool ce shows the image and caption of the selected category.
 						this.ce.SharedProps.AppearancesSmall.Appearance.Image = 
@@ -246,15 +246,15 @@ namespace Brivelin.CyApp
 				#endregion
 
 				#region Standard - Help overrule
-				if(cb!=null)
+				if(mModificationToolbar!=null)
 				{
-					// Every tool in cb is enabled exactly when a document is open, overriding the
+					// Every tool in mModificationToolbar is enabled exactly when a document is open, overriding the
 					// earlier settings.
-					foreach(ToolBase tbase in cb.Tools) tbase.SharedProps.Enabled = haveDevs;
+					foreach(ToolBase tbase in mModificationToolbar.Tools) tbase.SharedProps.Enabled = haveDevs;
 				}
 				#endregion Standard - Help overrule
 
-				if (cc != null)
+				if (mPlugInMenusToolbar != null)
 				{
 					P(haveDevs);
 				}
@@ -557,9 +557,9 @@ namespace Brivelin.CyApp
 
 				// Add tool to popup menu.
 				ToolBase popToolCopy = this.ce.Tools.AddTool(categoryTool.Key);
-				if(this.ca!=null)
+				if(this.mCategoriesToolbar!=null)
 				{
-					ToolBase toolDevCopy = this.ca.Tools.AddTool(categoryTool.Key);
+					ToolBase toolDevCopy = this.mCategoriesToolbar.Tools.AddTool(categoryTool.Key);
 				}
 				#endregion
 
@@ -668,9 +668,9 @@ namespace Brivelin.CyApp
 				// Check for which tool type to add.
 				if(parentData.ToolType == ToolsData.TypeOfTool.PopupButton)
 				{
-					// Popup parents are looked up by GUID key in bx and assumed to be
+					// Popup parents are looked up by GUID key in mCategoryToolsToolbar and assumed to be
 					// PopupMenuTool; the cast throws otherwise.
-					ToolBase mainToolParent  = this.bx.Tools[parentToolID.ToString()];
+					ToolBase mainToolParent  = this.mCategoryToolsToolbar.Tools[parentToolID.ToString()];
 
 					ToolBase mainTool;
 					Appearance appearance = new Appearance();

@@ -269,9 +269,9 @@ namespace Brivelin.CyApp
 			}
 
 			// The tool must be registered in the manager's Tools collection before
-			// cc.Tools.AddTool can add an instance by key.
+			// mPlugInMenusToolbar.Tools.AddTool can add an instance by key.
 			int index = this.MainToolbarsManager.Tools.Add(tool);
-			this.cc.Tools.AddTool(tool.Key);
+			this.mPlugInMenusToolbar.Tools.AddTool(tool.Key);
 
 			MenuBarData menuContainer = new MenuBarData(menuID, menuText, tool);
 			// be is the list of plug-in menus. Every other plug-in menu method searches it, so a
@@ -298,10 +298,10 @@ namespace Brivelin.CyApp
 			{
 				if( key == item.MenuTool.Key )
 				{
-					// The menu instance is removed from cc before the shared tool definition is
+					// The menu instance is removed from mPlugInMenusToolbar before the shared tool definition is
 					// removed from the manager, which is the reverse of the order used when
 					// adding.
-					this.cc.Tools.Remove(item.MenuTool);
+					this.mPlugInMenusToolbar.Tools.Remove(item.MenuTool);
 					this.MainToolbarsManager.Tools.Remove(item.MenuTool);
 
 					be.Remove(item);

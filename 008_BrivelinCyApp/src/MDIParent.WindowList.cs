@@ -275,7 +275,7 @@ namespace Brivelin.CyApp
                 switch (menubar)
                 {
                     case ApplicationMenubarEntry.TOOLS: // Tools
-                        menu = bt.Tools[A.MR.L(9685)] as PopupMenuTool;
+                        menu = mMenuToolbar.Tools[A.MR.L(9685)] as PopupMenuTool;
                         break;
                     default:
                         return;

@@ -296,7 +296,7 @@ namespace Brivelin.CyApp
 		            // therefore shows the setting even if the two had drifted apart.
 		            Brivelin.CyCore.Application.Settings.Grid.Enabled = !Brivelin.CyCore.Application.Settings.Grid.Enabled;
 		            Brivelin.CyCore.Application.Settings.Grid.InvokeEvent(DialogDataEventType.AppliedToObject, Brivelin.CyCore.Application.Settings, null);
-		            StateButtonTool gridButton = bu.Tools[A.MR.L(5954)] as StateButtonTool;
+		            StateButtonTool gridButton = mViewControlToolbar.Tools[A.MR.L(5954)] as StateButtonTool;
 		            if(gridButton != null){
 		                gridButton.Checked = Brivelin.CyCore.Application.Settings.Grid.Enabled;
 		            }
@@ -313,7 +313,7 @@ namespace Brivelin.CyApp
 		            // Same toggle-then-sync pattern as the grid, with page index 3 for the
 		            // right-click dialog.
 		            Brivelin.CyCore.Application.Settings.Snap.Enabled = !Brivelin.CyCore.Application.Settings.Snap.Enabled;
-		            StateButtonTool snapButton = bu.Tools[A.MR.L(5963)] as StateButtonTool;
+		            StateButtonTool snapButton = mViewControlToolbar.Tools[A.MR.L(5963)] as StateButtonTool;
 		            if(snapButton != null){
 		                snapButton.Checked = Brivelin.CyCore.Application.Settings.Snap.Enabled;
 		            }
@@ -330,7 +330,7 @@ namespace Brivelin.CyApp
 		            // syncs the button.
 		            Brivelin.CyCore.Application.Settings.Common.ShowLineWidth = !Brivelin.CyCore.Application.Settings.Common.ShowLineWidth;
 		            Brivelin.CyCore.Application.Settings.Common.InvokeEvent(DialogDataEventType.AppliedToObject, Brivelin.CyCore.Application.Settings.Common, null);
-		            StateButtonTool lineWidthButton = bu.Tools[A.MR.L(5972)] as StateButtonTool;
+		            StateButtonTool lineWidthButton = mViewControlToolbar.Tools[A.MR.L(5972)] as StateButtonTool;
 		            if(lineWidthButton != null){
 		                lineWidthButton.Checked = Brivelin.CyCore.Application.Settings.Common.ShowLineWidth;
 		            }
@@ -342,7 +342,7 @@ namespace Brivelin.CyApp
 		            // Same pattern for guide visibility.
 		            Brivelin.CyCore.Application.Settings.Common.ShowGuides = !Brivelin.CyCore.Application.Settings.Common.ShowGuides;
 		            Brivelin.CyCore.Application.Settings.Common.InvokeEvent(DialogDataEventType.AppliedToObject, Brivelin.CyCore.Application.Settings.Common, null);
-		            StateButtonTool guidesButton = bu.Tools[A.MR.L(5999)] as StateButtonTool;
+		            StateButtonTool guidesButton = mViewControlToolbar.Tools[A.MR.L(5999)] as StateButtonTool;
 		            if(guidesButton != null){
 		                guidesButton.Checked = Brivelin.CyCore.Application.Settings.Common.ShowGuides;
 		            }
@@ -372,7 +372,7 @@ namespace Brivelin.CyApp
 		            // The sub-tool is shown first. The straight section tool starts only if that
 		            // sub-tool is enabled, so a disabled sub-tool leaves just the menu change.
 		            ShowSubTools(A.MR.L(9773));
-		            if(bz.Tools[A.MR.L(9773)].SharedProps.Enabled){
+		            if(mMainToolbar.Tools[A.MR.L(9773)].SharedProps.Enabled){
 		                Brivelin.CyCore.Sections.Sections.StartStraightSectionTool(ActiveMdiChild as IView);
 		            }
 		        }
@@ -458,7 +458,7 @@ namespace Brivelin.CyApp
 		            // F runs before the sub-tool is revealed, so the sub-tool is shown, enabled
 		            // and checked only after F's changes.
 		            F();
-		            foreach(ToolBase subTool in bz.Tools){
+		            foreach(ToolBase subTool in mMainToolbar.Tools){
 		                if(subTool.Key == A.MR.L(7451)){
 		                    subTool.InstanceProps.Visible = DefaultableBoolean.True;
 		                    subTool.SharedProps.Enabled = true;
@@ -639,7 +639,7 @@ namespace Brivelin.CyApp
 		        // without looking for a checked sub-tool.
 		        bj = command;
 		        if(button == MouseButtons.Left){
-		            ToolBase rectTool = bz.Tools[A.MR.L(10372)];
+		            ToolBase rectTool = mMainToolbar.Tools[A.MR.L(10372)];
 		            if(rectTool != null){
 		                rectTool.InstanceProps.Visible = DefaultableBoolean.True;
 		                am.Add(rectTool);
@@ -931,7 +931,7 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(11128)){
 		        if(button == MouseButtons.Left){
-		            ToolBase measureTool = bz.Tools[A.MR.L(11497)];
+		            ToolBase measureTool = mMainToolbar.Tools[A.MR.L(11497)];
 		            if(measureTool != null){
 		                measureTool.InstanceProps.Visible = DefaultableBoolean.True;
 		                am.Add(measureTool);
@@ -949,7 +949,7 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(11165)){
 		        if(button == MouseButtons.Left){
-		            ToolBase measureTool = bz.Tools[A.MR.L(11542)];
+		            ToolBase measureTool = mMainToolbar.Tools[A.MR.L(11542)];
 		            if(measureTool != null){
 		                measureTool.InstanceProps.Visible = DefaultableBoolean.True;
 		                am.Add(measureTool);
@@ -1112,7 +1112,7 @@ namespace Brivelin.CyApp
 		        if(button == MouseButtons.Left){
 		            // Reveals the matching sub-tool so that later clicks can start the text tool
 		            // directly from it.
-		            ToolBase textTool = bz.Tools[A.MR.L(11706)];
+		            ToolBase textTool = mMainToolbar.Tools[A.MR.L(11706)];
 		            if(textTool != null){
 		                textTool.InstanceProps.Visible = DefaultableBoolean.True;
 		                am.Add(textTool);
@@ -1129,7 +1129,7 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(11723)){
 		        if(button == MouseButtons.Left){
-		            ToolBase labelTool = bz.Tools[A.MR.L(11750)];
+		            ToolBase labelTool = mMainToolbar.Tools[A.MR.L(11750)];
 		            if(labelTool != null){
 		                labelTool.InstanceProps.Visible = DefaultableBoolean.True;
 		                am.Add(labelTool);
@@ -1601,11 +1601,11 @@ namespace Brivelin.CyApp
 		}
 
 		/// <summary>
-		/// Shows every tool in bz whose key is among the given keys and adds it to am. Tools are
-		/// visited in bz order, and keys with no match are skipped.
+		/// Shows every tool in mMainToolbar whose key is among the given keys and adds it to am. Tools are
+		/// visited in mMainToolbar order, and keys with no match are skipped.
 		/// </summary>
 		private void ShowSubTools(params string[] keys){
-		    foreach(ToolBase subTool in bz.Tools){
+		    foreach(ToolBase subTool in mMainToolbar.Tools){
 		        if(Array.IndexOf(keys, subTool.Key) >= 0){
 		            subTool.InstanceProps.Visible = DefaultableBoolean.True;
 		            am.Add(subTool);
