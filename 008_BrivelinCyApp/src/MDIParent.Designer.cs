@@ -86,10 +86,10 @@ namespace Brivelin.CyApp
 		private UltraToolbar mCategoriesToolbar;	// categories
 		private UltraToolbar mModificationToolbar;	// modification tools: their category menu cf, then the tools
 		private UltraToolbar mPlugInMenusToolbar;	// plug-in menus
-		private StateButtonTool cd;	// single view
-		private PopupMenuTool ce;	// category chooser
+		private StateButtonTool mSingleViewTool;	// single view
+		private PopupMenuTool mCategoryChooser;	// category chooser
 		private PopupMenuTool cf;	// modification categories
-		private ComboBoxTool ck;	// saved viewpoints
+		private ComboBoxTool mViewPointsCombo;	// saved viewpoints
 
 		// State
 		private readonly ArrayList am = new ArrayList();		// sub-tools shown for the active tool
@@ -257,12 +257,12 @@ namespace Brivelin.CyApp
 			// one display mode and one background at a time: each group is an option set under its menu's key
 			foreach (int id in new[] { 5610, 5627, 5652, 5685, 5702 }) State(id, false).OptionSetKey = display.Key;
 			foreach (int id in new[] { 5808, 5827, 5852, 5867, 5890, 5917 }) State(id, false).OptionSetKey = background.Key;
-			this.ck = new ComboBoxTool(Util.CAMERA_VIEW_ID);
-			this.ck.SharedProps.Caption = ResourceHelper.GetString(Util.CAMERA_VIEW_ID);
-			this.ck.SharedProps.ToolTipText = ResourceHelper.GetString(Util.CAMERA_VIEW_ID);
-			this.ck.ValueList = new ValueList();
-			this.MainToolbarsManager.Tools.Add(this.ck);
-			Add(this.mView3DToolbar, display, State(5731, false), State(5750, true), background, this.ck, Button(11783),
+			this.mViewPointsCombo = new ComboBoxTool(Util.CAMERA_VIEW_ID);
+			this.mViewPointsCombo.SharedProps.Caption = ResourceHelper.GetString(Util.CAMERA_VIEW_ID);
+			this.mViewPointsCombo.SharedProps.ToolTipText = ResourceHelper.GetString(Util.CAMERA_VIEW_ID);
+			this.mViewPointsCombo.ValueList = new ValueList();
+			this.MainToolbarsManager.Tools.Add(this.mViewPointsCombo);
+			Add(this.mView3DToolbar, display, State(5731, false), State(5750, true), background, this.mViewPointsCombo, Button(11783),
 				Button(11883), Button(11812), Button(11829), Button(11920), Button(11951), Button(11980));
 
 			// Window
@@ -307,16 +307,16 @@ namespace Brivelin.CyApp
 			Add(this.mViewControlToolbar, State(5954, false), State(5963, false), State(5972, false), State(5999, false));
 
 			// categories, their chooser, the single-view tool and the foils
-			this.ce = new PopupMenuTool(Util.LocalSVRM(Util.CATEGORY_ID));
-			this.ce.SharedProps.Caption = ResourceHelper.GetString(Util.CATEGORY_ID);
-			this.MainToolbarsManager.Tools.Add(this.ce);
-			this.cd = new StateButtonTool(cTOOLNAME_SINGLE_VIEW);
-			this.cd.SharedProps.Caption = ResourceHelper.GetString(cTOOLNAME_SINGLE_VIEW);
-			this.MainToolbarsManager.Tools.Add(this.cd);
+			this.mCategoryChooser = new PopupMenuTool(Util.LocalSVRM(Util.CATEGORY_ID));
+			this.mCategoryChooser.SharedProps.Caption = ResourceHelper.GetString(Util.CATEGORY_ID);
+			this.MainToolbarsManager.Tools.Add(this.mCategoryChooser);
+			this.mSingleViewTool = new StateButtonTool(cTOOLNAME_SINGLE_VIEW);
+			this.mSingleViewTool.SharedProps.Caption = ResourceHelper.GetString(cTOOLNAME_SINGLE_VIEW);
+			this.MainToolbarsManager.Tools.Add(this.mSingleViewTool);
 			this.cf = new PopupMenuTool(cTOOLNAME_FOIL_MENU);
 			this.cf.SharedProps.Caption = ResourceHelper.GetString(cTOOLNAME_FOIL_MENU);
 			this.MainToolbarsManager.Tools.Add(this.cf);
-			Add(this.mCategoryToolsToolbar, this.ce);	// mCategoriesToolbar holds only the category tools (their keys are Guids, UpdateUI selects its first)
+			Add(this.mCategoryToolsToolbar, this.mCategoryChooser);	// mCategoriesToolbar holds only the category tools (their keys are Guids, UpdateUI selects its first)
 			Add(this.mModificationToolbar, this.cf);	// first on mModificationToolbar, which _HideLastItemThatInsterted2 keeps shown
 
 			this.MainToolbarsManager.ToolClick += new Infragistics.Win.UltraWinToolbars.ToolClickEventHandler(this.OnToolbarToolClick);

@@ -50,7 +50,7 @@ namespace Brivelin.CyApp
                 MainToolbarsManager.EventManager.SetEnabled(ToolbarEventIds.AfterToolCloseup, false);
 
                 // A category-toolbar activation is mirrored onto mCategoryToolsToolbar, and the tool's small image
-                // and caption are copied to ce.
+                // and caption are copied to mCategoryChooser.
                 UltraWinToolbars.UltraToolbar owningToolbar = mCategoriesToolbar;
                 if (owningToolbar != null)
                 {
@@ -61,8 +61,8 @@ namespace Brivelin.CyApp
                             ExecuteItemClick(tool, mCategoryToolsToolbar, false);
 
                             //copy all the elements that we're interested in
-                            ce.SharedProps.AppearancesSmall.Appearance.Image = tool.SharedProps.AppearancesSmall.Appearance.Image;
-                            ce.SharedProps.Caption = tool.SharedProps.Caption;
+                            mCategoryChooser.SharedProps.AppearancesSmall.Appearance.Image = tool.SharedProps.AppearancesSmall.Appearance.Image;
+                            mCategoryChooser.SharedProps.Caption = tool.SharedProps.Caption;
 
                             ShowTabGroupHeaders();
                             break;
@@ -215,8 +215,8 @@ namespace Brivelin.CyApp
                             ExecuteItemClick(tool1, mCategoryToolsToolbar, false);
 
                             //copy all the elements that we're interested in
-                            ce.SharedProps.AppearancesSmall.Appearance.Image = tool1.SharedProps.AppearancesSmall.Appearance.Image;
-                            ce.SharedProps.Caption = tool1.SharedProps.Caption;
+                            mCategoryChooser.SharedProps.AppearancesSmall.Appearance.Image = tool1.SharedProps.AppearancesSmall.Appearance.Image;
+                            mCategoryChooser.SharedProps.Caption = tool1.SharedProps.Caption;
 
                             ShowTabGroupHeaders();
                             break;
@@ -345,7 +345,7 @@ namespace Brivelin.CyApp
                             ViewMap3D viewMap = curForm.ViewMap as ViewMap3D;
                             if (viewMap != null)
                             {
-                                Infragistics.Win.ValueList listBox = ck.ValueList as Infragistics.Win.ValueList;
+                                Infragistics.Win.ValueList listBox = mViewPointsCombo.ValueList as Infragistics.Win.ValueList;
                                 // SelectedIndex is checked against both ends of the item list
                                 // before indexing, so -1 or a stale index is ignored.
                                 if (listBox.SelectedIndex >= 0)
@@ -358,8 +358,8 @@ namespace Brivelin.CyApp
                                         // Clearing the selection and restoring the tooltip text
                                         // makes the list act as a command: choosing the same
                                         // viewpoint again still fires.
-                                        ck.SelectedItem = null;
-                                        ck.Text = ck.SharedProps.ToolTipText;
+                                        mViewPointsCombo.SelectedItem = null;
+                                        mViewPointsCombo.Text = mViewPointsCombo.SharedProps.ToolTipText;
                                     }
                                 }
                             }
@@ -596,13 +596,13 @@ namespace Brivelin.CyApp
 
             InitializeApplicationMRU();
 
-            // The first state button in ce and in cf starts checked. An empty tool list or a first
+            // The first state button in mCategoryChooser and in cf starts checked. An empty tool list or a first
             // tool that is not a state button is skipped.
-            if (ce != null && ce.Tools != null)
+            if (mCategoryChooser != null && mCategoryChooser.Tools != null)
             {
-                if (ce.Tools.Count > 0)
+                if (mCategoryChooser.Tools.Count > 0)
                 {
-                    UltraWinToolbars.StateButtonTool first_tool = ce.Tools[0] as UltraWinToolbars.StateButtonTool;
+                    UltraWinToolbars.StateButtonTool first_tool = mCategoryChooser.Tools[0] as UltraWinToolbars.StateButtonTool;
                     if (first_tool != null)
                         first_tool.Checked = true;
                 }

@@ -58,10 +58,10 @@ namespace Brivelin.CyApp
 
 				if (!haveDevs)
 				{
-					// With no documents the tool cd is cleared in both the mCategoriesToolbar and mCategoryToolsToolbar groups and
+					// With no documents the tool mSingleViewTool is cleared in both the mCategoriesToolbar and mCategoryToolsToolbar groups and
 					// unchecked.
-					L(this.cd, this.mCategoryToolsToolbar, false);
-					this.cd.Checked = false;
+					L(this.mSingleViewTool, this.mCategoryToolsToolbar, false);
+					this.mSingleViewTool.Checked = false;
 				}
 
 				#region List of all tool Key's
@@ -165,7 +165,7 @@ namespace Brivelin.CyApp
 				}
 				#endregion Standard New-Open, Save, Print and Help toolbar
 
-				// cd is checked only when exactly one document with exactly one view is open.
+				// mSingleViewTool is checked only when exactly one document with exactly one view is open.
 				if(haveDevs)
 				{
 					if (Application.DocList.Count == 1)
@@ -175,7 +175,7 @@ namespace Brivelin.CyApp
 						{
 							if(doc.Views.Count==1)
 							{
-								this.cd.Checked = true;
+								this.mSingleViewTool.Checked = true;
 							}
 						}
 					}
@@ -233,10 +233,10 @@ namespace Brivelin.CyApp
 
 						L(usable, this.mCategoryToolsToolbar, false);
 
-						// The popup tool ce shows the image and caption of the selected category.
-						this.ce.SharedProps.AppearancesSmall.Appearance.Image = 
+						// The popup tool mCategoryChooser shows the image and caption of the selected category.
+						this.mCategoryChooser.SharedProps.AppearancesSmall.Appearance.Image = 
 							usable.SharedProps.AppearancesSmall.Appearance.Image;
-						this.ce.SharedProps.Caption = usable.SharedProps.Caption;
+						this.mCategoryChooser.SharedProps.Caption = usable.SharedProps.Caption;
 						ShowTabGroupHeaders();
 						button_ToolValueChanged(usable, MouseButtons.Left);
 					}
@@ -298,7 +298,7 @@ namespace Brivelin.CyApp
 					}
 					// The list is rebuilt from scratch on every call, one entry per BViewPoint,
 					// holding the object as its data value.
-					ValueList items = this.ck.ValueList;
+					ValueList items = this.mViewPointsCombo.ValueList;
 					items.ValueListItems.Clear();
 					ValueListItem selectableItem = null;
 					foreach (BaseObject obj in bFoilInternal.BaseObjectList)
@@ -315,16 +315,16 @@ namespace Brivelin.CyApp
 					// selectableItem is never assigned, so the selection is never set here.
 					if (selectableItem != null)
 					{
-						this.ck.SelectedItem = selectableItem;
+						this.mViewPointsCombo.SelectedItem = selectableItem;
 					}
 				}
 				else
 				{
-					this.ck.ValueList.ValueListItems.Clear();
+					this.mViewPointsCombo.ValueList.ValueListItems.Clear();
 				}
 
 				// Update ComboTool
-				this.ck.Text = this.ck.SharedProps.ToolTipText;
+				this.mViewPointsCombo.Text = this.mViewPointsCombo.SharedProps.ToolTipText;
 
 				this.UpdateModificationHowButtons(false);
 			}
@@ -556,7 +556,7 @@ namespace Brivelin.CyApp
 				this.MainToolbarsManager.Tools.Add( categoryTool );
 
 				// Add tool to popup menu.
-				ToolBase popToolCopy = this.ce.Tools.AddTool(categoryTool.Key);
+				ToolBase popToolCopy = this.mCategoryChooser.Tools.AddTool(categoryTool.Key);
 				if(this.mCategoriesToolbar!=null)
 				{
 					ToolBase toolDevCopy = this.mCategoriesToolbar.Tools.AddTool(categoryTool.Key);
