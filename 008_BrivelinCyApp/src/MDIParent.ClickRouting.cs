@@ -159,7 +159,7 @@ namespace Brivelin.CyApp
             if (btn == MouseButtons.Right)
             {
                 //Plug-In을 통해 Resgister된 ToolsBars에서 CatID의 CategoryToolsData를 얻는다.
-                catToolsData = aq[catID] as Brivelin.CyCore.PlugIn.CategoryToolsData;
+                catToolsData = mCategoriesById[catID] as Brivelin.CyCore.PlugIn.CategoryToolsData;
                 if(catToolsData != null)
                 {
                     //Plug-In을 통해 Resgister된 Category Tool의 우클릭 EventHandler 호출함
@@ -171,7 +171,7 @@ namespace Brivelin.CyApp
                     {
                         //Plug-In을 통해 Resgister된 ToolsBars에서 CatID의 CategoryToolsData를 모른다.
                         //ToolsBars에 Category와 Catetory에 Property CategoryTools Check
-                        foreach (DictionaryEntry deToolBars in aq)
+                        foreach (DictionaryEntry deToolBars in mCategoriesById)
                         {
                             catToolsData = deToolBars.Value as Brivelin.CyCore.PlugIn.CategoryToolsData;
                             if (catToolsData == null) continue;
@@ -241,7 +241,7 @@ namespace Brivelin.CyApp
 
                         //Plug-In을 통해 Resgister된 ToolsBars에서 CatID의 CategoryToolsData를 모른다.
                         //ToolsBars에 Category와 Catetory에 Property CategoryTools Check
-                        foreach (DictionaryEntry deToolBars in aq)
+                        foreach (DictionaryEntry deToolBars in mCategoriesById)
                         {
                             catToolsData = deToolBars.Value as Brivelin.CyCore.PlugIn.CategoryToolsData;
                             if (catToolsData == null) continue;
@@ -303,20 +303,20 @@ namespace Brivelin.CyApp
             }
 
             //Plug-In을 통해 Resgister된 ToolsBars에서 CatID의 CategoryToolsData를 얻는다.
-            catToolsData = aq[catID] as Brivelin.CyCore.PlugIn.CategoryToolsData;
+            catToolsData = mCategoriesById[catID] as Brivelin.CyCore.PlugIn.CategoryToolsData;
             // Left click on a category: the tools shown for the previous category are hidden
             // first, then this category's tools are shown.
             if (catToolsData != null)
             {
                 //Sub Tool Show-Hide
-                foreach (object item in an)
+                foreach (object item in mShownPlugInTools)
                 {
                     var tb = item as ToolBase;
                     if (tb != null) tb.InstanceProps.Visible = DefaultableBoolean.False;
                 }
                 // The list is cleared after hiding, so it only ever holds the tools of the current
                 // category.
-                an.Clear();
+                mShownPlugInTools.Clear();
 
                 //Plug-In을 통해 Resgister된 Category의 CategoryTool를 foreach하며
                 if (catToolsData.CategoryTools != null)
@@ -330,7 +330,7 @@ namespace Brivelin.CyApp
                     mainTool.InstanceProps.Visible = DefaultableBoolean.True;
                     mainTool.SharedProps.Enabled = true;
                     
-                    an.Add(mainTool);
+                    mShownPlugInTools.Add(mainTool);
                 }
 
                 //Plug-In을 통해 Resgister된 Category의 Category Tool Click EventHandler를 호출
@@ -344,7 +344,7 @@ namespace Brivelin.CyApp
             //ViewMenu Click
             //Plug-In을 통해 Resgister된 ToolsBars에서 CatID의 CategoryToolsData를 모른다.
             //ToolsBars에 Category와 Catetory에 Subproperty(Tool) Check
-            foreach (DictionaryEntry deToolBars in aq)
+            foreach (DictionaryEntry deToolBars in mCategoriesById)
             {
                 catToolsData = deToolBars.Value as Brivelin.CyCore.PlugIn.CategoryToolsData;
                 if (catToolsData == null) continue;
@@ -440,7 +440,7 @@ namespace Brivelin.CyApp
                         {
                             tdt.InstanceProps.Visible = DefaultableBoolean.True;
                             tdt.SharedProps.Enabled = true;
-                            am.Add(tdt);
+                            mShownSubTools.Add(tdt);
                         }
 
                         var stbPage = tdt as StateButtonTool;
@@ -536,7 +536,7 @@ namespace Brivelin.CyApp
                                 {
                                     tdt.InstanceProps.Visible = DefaultableBoolean.True;
                                     tdt.SharedProps.Enabled = true;
-                                    am.Add(tdt);
+                                    mShownSubTools.Add(tdt);
                                 }
 
                                 var stbPage = tdt as StateButtonTool;
@@ -605,7 +605,7 @@ namespace Brivelin.CyApp
 
                             subTool.InstanceProps.Visible = DefaultableBoolean.True;
                             subTool.SharedProps.Enabled = true;
-                            am.Add(subTool);
+                            mShownSubTools.Add(subTool);
 
                             var stb = subTool as StateButtonTool;
                             if (stb == null) continue;

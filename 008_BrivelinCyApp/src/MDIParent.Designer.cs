@@ -92,13 +92,13 @@ namespace Brivelin.CyApp
 		private ComboBoxTool mViewPointsCombo;	// saved viewpoints
 
 		// State
-		private readonly ArrayList am = new ArrayList();		// sub-tools shown for the active tool
-		private readonly ArrayList an = new ArrayList();		// plug-in main tools shown
-		private readonly ArrayList ao = new ArrayList();		// temporary how buttons (ButtonDescriptor)
-		private readonly Hashtable ap = new Hashtable();		// view form props while tabbed
-		private readonly Hashtable aq = new Hashtable();		// categories by id
-		private readonly ArrayList ar = new ArrayList();		// custom views
-		private readonly ArrayList be = new ArrayList();		// plug-in menus (MenuBarData)
+		private readonly ArrayList mShownSubTools = new ArrayList();		// sub-tools shown for the active tool
+		private readonly ArrayList mShownPlugInTools = new ArrayList();		// plug-in main tools shown
+		private readonly ArrayList mTemporaryHowButtons = new ArrayList();		// temporary how buttons (ButtonDescriptor)
+		private readonly Hashtable mTabbedViewFormProps = new Hashtable();		// view form props while tabbed
+		private readonly Hashtable mCategoriesById = new Hashtable();		// categories by id
+		private readonly ArrayList mCustomViews = new ArrayList();		// custom views
+		private readonly ArrayList mPlugInMenuBars = new ArrayList();		// plug-in menus (MenuBarData)
 		private readonly List<KeyValuePair<string, ToolsData>> bf = new List<KeyValuePair<string, ToolsData>>();
 		private bool bd;		// view option state (tool 9462)
 		private bool bg;		// loading

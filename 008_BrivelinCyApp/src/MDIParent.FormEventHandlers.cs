@@ -190,7 +190,7 @@ namespace Brivelin.CyApp
                             ExecuteItemClick(tool1, ultra_tool_bar, true);
 
                             // execute plugin click
-                            foreach (Object obj in ao)
+                            foreach (Object obj in mTemporaryHowButtons)
                             {
                                 ButtonDescriptor bd = obj as ButtonDescriptor;
                                 if (bd != null)
@@ -298,7 +298,7 @@ namespace Brivelin.CyApp
                                             continue;
                                         }
 
-                                        CategoryToolsData toolsData = aq[categoryGuid] as CategoryToolsData;
+                                        CategoryToolsData toolsData = mCategoriesById[categoryGuid] as CategoryToolsData;
                                         if (toolsData != null)
                                         {
                                             if (toolsData.CategoryToolRightClickHandler == null)
@@ -481,13 +481,13 @@ namespace Brivelin.CyApp
             {
                 if (bSet == true)
                 {
-                    // Entering tab mode saves each child's form properties in ap, keyed by
+                    // Entering tab mode saves each child's form properties in mTabbedViewFormProps, keyed by
                     // ViewGuid, before mTabbedMdiManager is enabled.
                     foreach (Form form in this.MdiChildren)
                     {
                         MDIChild mdiChild = form as MDIChild;
                         if (mdiChild != null)
-                            ap.Add(mdiChild.ViewGuid, mdiChild.FormProps.FormProps);
+                            mTabbedViewFormProps.Add(mdiChild.ViewGuid, mdiChild.FormProps.FormProps);
                     }
                     mTabbedMdiManager.Enabled = bSet;
                     foreach (Form form in this.MdiChildren)
@@ -518,7 +518,7 @@ namespace Brivelin.CyApp
                             if (mdiChild != null)
                             {
                                 ICyPersistFormProps formProps = mdiChild.FormProps;
-                                object obj = ap[mdiChild.ViewGuid];
+                                object obj = mTabbedViewFormProps[mdiChild.ViewGuid];
                                 if (obj != null)
                                 {
                                     // Leaving tab mode restores the saved properties. Children
@@ -540,9 +540,9 @@ namespace Brivelin.CyApp
                     }
                     finally
                     {
-                        // ap is always emptied, even if the restore fails, so the next entry into
+                        // mTabbedViewFormProps is always emptied, even if the restore fails, so the next entry into
                         // tab mode starts from a fresh snapshot.
-                        ap.Clear();
+                        mTabbedViewFormProps.Clear();
                     }
                 }
             }

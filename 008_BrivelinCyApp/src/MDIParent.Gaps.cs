@@ -33,7 +33,7 @@ namespace Brivelin.CyApp
 					continue;
 				subTool.InstanceProps.Visible = DefaultableBoolean.True;
 				subTool.SharedProps.Enabled = true;
-				am.Add(subTool);
+				mShownSubTools.Add(subTool);
 			}
 		}
 
@@ -42,9 +42,9 @@ namespace Brivelin.CyApp
 		/// </summary>
 		private void ClearStateButtonToolGroup()
 		{
-			foreach (ToolBase subTool in am)
+			foreach (ToolBase subTool in mShownSubTools)
 				subTool.InstanceProps.Visible = DefaultableBoolean.False;
-			am.Clear();
+			mShownSubTools.Clear();
 		}
 
 		/// <summary>

@@ -303,7 +303,7 @@ namespace Brivelin.CyApp
                     {
                         tB.InstanceProps.Visible = Infragistics.Win.DefaultableBoolean.True;
                         tB.SharedProps.Enabled = true;
-                        this.am.Add(tB);
+                        this.mShownSubTools.Add(tB);
                         ((StateButtonTool)tB).Checked = true;
                         break;
                     }

@@ -360,7 +360,7 @@ namespace Brivelin.CyApp
 		/// </summary>
 		private void _DoDocumentRelatedEnableOrDisable( bool enableOrDisable )
 		{
-			foreach( MenuBarData container in be )
+			foreach( MenuBarData container in mPlugInMenuBars )
 			{
 				if( container != null )
 				{
@@ -548,17 +548,17 @@ namespace Brivelin.CyApp
 		/// </summary>
 		private void _HideLastItemThatInsterted()
 		{
-			if( am != null )
+			if( mShownSubTools != null )
 			{
-				for( int i = 0; i < am.Count; i++ )
+				for( int i = 0; i < mShownSubTools.Count; i++ )
 				{
-					ToolBase currentTool = am[i] as ToolBase;
+					ToolBase currentTool = mShownSubTools[i] as ToolBase;
 					if( currentTool != null )
 					{
 						currentTool.InstanceProps.Visible = DefaultableBoolean.False;
 					}
 				}
-				am.Clear();
+				mShownSubTools.Clear();
 			}
 		}
 
@@ -585,12 +585,12 @@ namespace Brivelin.CyApp
 			if( bFlag )
 			{
 				tool.InstanceProps.Visible = DefaultableBoolean.True;
-				int i = am.Add( tool );
+				int i = mShownSubTools.Add( tool );
 			}
 			else
 			{
 				tool.InstanceProps.Visible = DefaultableBoolean.False;
-				am.Remove( tool );
+				mShownSubTools.Remove( tool );
 			}
 		}
 

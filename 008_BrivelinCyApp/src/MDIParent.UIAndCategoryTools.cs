@@ -161,7 +161,7 @@ namespace Brivelin.CyApp
 						L(tbase,true,haveDevs,false,true,null);
 					}
 
-					this.am.Clear();
+					this.mShownSubTools.Clear();
 				}
 				#endregion Standard New-Open, Save, Print and Help toolbar
 
@@ -191,7 +191,7 @@ namespace Brivelin.CyApp
 					// their keys are the category GUID strings used as tool keys.
 					if(!haveDevs)
 					{
-						IEnumerator ID = this.aq.Values.GetEnumerator();
+						IEnumerator ID = this.mCategoriesById.Values.GetEnumerator();
 						while ( ID.MoveNext() )
 						{
 							CategoryToolsData data = ID.Current as CategoryToolsData;
@@ -542,7 +542,7 @@ namespace Brivelin.CyApp
 
 				// Registering the same category ID twice throws from Add, before any tool is
 				// created.
-				this.aq.Add( categoryToolData.CategoryID, categoryToolData );
+				this.mCategoriesById.Add( categoryToolData.CategoryID, categoryToolData );
 
 				// Define main category tool.
 				StateButtonTool categoryTool = new StateButtonTool( categoryToolData.CategoryID.ToString() );
@@ -596,7 +596,7 @@ namespace Brivelin.CyApp
 					this.MainToolbarsManager.BeginUpdate();
 				}
 
-				CategoryToolsData categoryData = this.aq[categoryID] as CategoryToolsData;
+				CategoryToolsData categoryData = this.mCategoriesById[categoryID] as CategoryToolsData;
 				if(categoryData == null)
 					return;
 

@@ -239,7 +239,7 @@ namespace Brivelin.CyApp
 			
 			// Adding is idempotent. A second call with a menuID that is already known returns
 			// without changing the existing caption or image.
-			foreach( MenuBarData item in be )
+			foreach( MenuBarData item in mPlugInMenuBars )
 			{
 				if( item.MenuGuid == menuID )
 				{
@@ -274,9 +274,9 @@ namespace Brivelin.CyApp
 			this.mPlugInMenusToolbar.Tools.AddTool(tool.Key);
 
 			MenuBarData menuContainer = new MenuBarData(menuID, menuText, tool);
-			// be is the list of plug-in menus. Every other plug-in menu method searches it, so a
+			// mPlugInMenuBars is the list of plug-in menus. Every other plug-in menu method searches it, so a
 			// menu created without this entry could never be found again.
-			be.Add(menuContainer);
+			mPlugInMenuBars.Add(menuContainer);
 		}
 
 		/// <summary>
@@ -292,9 +292,9 @@ namespace Brivelin.CyApp
 			}
 
 			string key = menuID.ToString();
-			// be.Remove is called while be is being enumerated. This only works because the method
+			// mPlugInMenuBars.Remove is called while mPlugInMenuBars is being enumerated. This only works because the method
 			// returns immediately afterwards, so the loop never continues over the changed list.
-			foreach( MenuBarData item in be )
+			foreach( MenuBarData item in mPlugInMenuBars )
 			{
 				if( key == item.MenuTool.Key )
 				{
@@ -304,7 +304,7 @@ namespace Brivelin.CyApp
 					this.mPlugInMenusToolbar.Tools.Remove(item.MenuTool);
 					this.MainToolbarsManager.Tools.Remove(item.MenuTool);
 
-					be.Remove(item);
+					mPlugInMenuBars.Remove(item);
 					return;
 				}
 			}
@@ -340,7 +340,7 @@ namespace Brivelin.CyApp
 						
 			// search for the menu entry, fail silently if not found
 			MenuBarData menuContainer = null;
-			foreach( MenuBarData item in be )
+			foreach( MenuBarData item in mPlugInMenuBars )
 			{
 				if( menuID == item.MenuGuid )
 				{
@@ -402,7 +402,7 @@ namespace Brivelin.CyApp
 							
 			// search for the menu entry, fail silently if not found
 			string key = menuID.ToString();
-			foreach( MenuBarData item in be )
+			foreach( MenuBarData item in mPlugInMenuBars )
 			{
 				if( key == item.MenuTool.Key )
 				{
@@ -455,7 +455,7 @@ namespace Brivelin.CyApp
 							
 			// search for the menu entry, fail silently if not found
 			string key = menuID.ToString();
-			foreach( MenuBarData item in be )
+			foreach( MenuBarData item in mPlugInMenuBars )
 			{
 				if( key == item.MenuTool.Key )
 				{
@@ -775,9 +775,9 @@ namespace Brivelin.CyApp
 		/// <param name="childView">the new custom view</param>
 		public void AddCustomView(CyBaseChild childView)
 		{
-			// Adding a view that is already in ar does not add it a second time. The existing view
+			// Adding a view that is already in mCustomViews does not add it a second time. The existing view
 			// is made visible and brought to the front.
-			foreach (CyBaseChild view in this.ar)
+			foreach (CyBaseChild view in this.mCustomViews)
 			{
 				if (view == childView)
 				{
@@ -787,7 +787,7 @@ namespace Brivelin.CyApp
 				}
 			}
 			
-			int index = this.ar.Add(childView);
+			int index = this.mCustomViews.Add(childView);
 			childView.Show();
 		}
 
@@ -801,11 +801,11 @@ namespace Brivelin.CyApp
 		/// <param name="childView">the custom view, which is closed in the moment</param>
 		public void RemoveCustomView(CyBaseChild childView)
 		{
-			foreach (CyBaseChild view in this.ar)
+			foreach (CyBaseChild view in this.mCustomViews)
 			{
 				if (view == childView)
 				{
-					// Close is called on the view, but the view is not removed from ar here.
+					// Close is called on the view, but the view is not removed from mCustomViews here.
 					view.Close();
 					return;
 				}

@@ -462,7 +462,7 @@ namespace Brivelin.CyApp
 		                if(subTool.Key == A.MR.L(7451)){
 		                    subTool.InstanceProps.Visible = DefaultableBoolean.True;
 		                    subTool.SharedProps.Enabled = true;
-		                    am.Add(subTool);
+		                    mShownSubTools.Add(subTool);
 		                    ((StateButtonTool)subTool).Checked = true;
 		                    break;
 		                }
@@ -482,7 +482,7 @@ namespace Brivelin.CyApp
 		            // checked. If neither is checked, the click only reveals them.
 		            string[] keys = { A.MR.L(10076), A.MR.L(10111) };
 		            ShowSubTools(keys);
-		            string next = FindCheckedSubToolKey(am, keys);
+		            string next = FindCheckedSubToolKey(mShownSubTools, keys);
 		            if(next != null){
 		                // The recursive call keeps the group's tool and button. Leaf handlers use
 		                // only the button, the view and bj.
@@ -549,11 +549,11 @@ namespace Brivelin.CyApp
 		        // too.
 		        bj = command;
 		        if(button == MouseButtons.Left){
-		            // Example: with the third key checked in am, a left click here re-dispatches
+		            // Example: with the third key checked in mShownSubTools, a left click here re-dispatches
 		            // to that key, which calls OnGuideHow3Click(view, bj).
 		            string[] keys = { A.MR.L(10201), A.MR.L(10220), A.MR.L(10239), A.MR.L(10258), A.MR.L(10277), A.MR.L(10296), A.MR.L(10315), A.MR.L(10334) };
 		            ShowSubTools(keys);
-		            string next = FindCheckedSubToolKey(am, keys);
+		            string next = FindCheckedSubToolKey(mShownSubTools, keys);
 		            if(next != null){
 		                return ExecuteToolCommand(next, tool, button, view, document);
 		            }
@@ -642,7 +642,7 @@ namespace Brivelin.CyApp
 		            ToolBase rectTool = mMainToolbar.Tools[A.MR.L(10372)];
 		            if(rectTool != null){
 		                rectTool.InstanceProps.Visible = DefaultableBoolean.True;
-		                am.Add(rectTool);
+		                mShownSubTools.Add(rectTool);
 		            }
 		            Brivelin.CyCore.Guides.Guides.OnGuideRectHow1Click(view, bj);
 		        }
@@ -663,7 +663,7 @@ namespace Brivelin.CyApp
 		        if(button == MouseButtons.Left){
 		            string[] keys = { A.MR.L(10422), A.MR.L(10453), A.MR.L(10484), A.MR.L(10515), A.MR.L(10546), A.MR.L(10577) };
 		            ShowSubTools(keys);
-		            string next = FindCheckedSubToolKey(am, keys);
+		            string next = FindCheckedSubToolKey(mShownSubTools, keys);
 		            if(next != null){
 		                return ExecuteToolCommand(next, tool, button, view, document);
 		            }
@@ -730,7 +730,7 @@ namespace Brivelin.CyApp
 		        if(button == MouseButtons.Left){
 		            string[] keys = { A.MR.L(10633), A.MR.L(10666), A.MR.L(10699) };
 		            ShowSubTools(keys);
-		            string next = FindCheckedSubToolKey(am, keys);
+		            string next = FindCheckedSubToolKey(mShownSubTools, keys);
 		            if(next != null){
 		                return ExecuteToolCommand(next, tool, button, view, document);
 		            }
@@ -770,7 +770,7 @@ namespace Brivelin.CyApp
 		        if(button == MouseButtons.Left){
 		            string[] keys = { A.MR.L(10755), A.MR.L(10778), A.MR.L(10801), A.MR.L(10824), A.MR.L(10847), A.MR.L(10870), A.MR.L(10893), A.MR.L(10916), A.MR.L(10939), A.MR.L(10962), A.MR.L(10987), A.MR.L(11012) };
 		            ShowSubTools(keys);
-		            string next = FindCheckedSubToolKey(am, keys);
+		            string next = FindCheckedSubToolKey(mShownSubTools, keys);
 		            if(next != null){
 		                return ExecuteToolCommand(next, tool, button, view, document);
 		            }
@@ -904,7 +904,7 @@ namespace Brivelin.CyApp
 		            bj = A.MR.L(11060);
 		            string[] keys = { A.MR.L(11245), A.MR.L(11288), A.MR.L(11331) };
 		            ShowSubTools(keys);
-		            string next = FindCheckedSubToolKey(am, keys);
+		            string next = FindCheckedSubToolKey(mShownSubTools, keys);
 		            if(next != null){
 		                return ExecuteToolCommand(next, tool, button, view, document);
 		            }
@@ -919,7 +919,7 @@ namespace Brivelin.CyApp
 		            bj = A.MR.L(11095);
 		            string[] keys = { A.MR.L(11374), A.MR.L(11415), A.MR.L(11456) };
 		            ShowSubTools(keys);
-		            string next = FindCheckedSubToolKey(am, keys);
+		            string next = FindCheckedSubToolKey(mShownSubTools, keys);
 		            if(next != null){
 		                return ExecuteToolCommand(next, tool, button, view, document);
 		            }
@@ -934,7 +934,7 @@ namespace Brivelin.CyApp
 		            ToolBase measureTool = mMainToolbar.Tools[A.MR.L(11497)];
 		            if(measureTool != null){
 		                measureTool.InstanceProps.Visible = DefaultableBoolean.True;
-		                am.Add(measureTool);
+		                mShownSubTools.Add(measureTool);
 		            }
 		            // bj is set to a key of its own, not the family key. The matching sub-tool
 		            // below sets the same value, so both paths give the measure code the same
@@ -952,7 +952,7 @@ namespace Brivelin.CyApp
 		            ToolBase measureTool = mMainToolbar.Tools[A.MR.L(11542)];
 		            if(measureTool != null){
 		                measureTool.InstanceProps.Visible = DefaultableBoolean.True;
-		                am.Add(measureTool);
+		                mShownSubTools.Add(measureTool);
 		            }
 		            bj = A.MR.L(12071);
 		            Measures.OnMeasureHow1Click(view, bj);
@@ -967,7 +967,7 @@ namespace Brivelin.CyApp
 		            bj = A.MR.L(11202);
 		            string[] keys = { A.MR.L(11587), A.MR.L(11638) };
 		            ShowSubTools(keys);
-		            string next = FindCheckedSubToolKey(am, keys);
+		            string next = FindCheckedSubToolKey(mShownSubTools, keys);
 		            if(next != null){
 		                return ExecuteToolCommand(next, tool, button, view, document);
 		            }
@@ -1115,7 +1115,7 @@ namespace Brivelin.CyApp
 		            ToolBase textTool = mMainToolbar.Tools[A.MR.L(11706)];
 		            if(textTool != null){
 		                textTool.InstanceProps.Visible = DefaultableBoolean.True;
-		                am.Add(textTool);
+		                mShownSubTools.Add(textTool);
 		            }
 		            TextTool.OnTextHow1Click(view);
 		        }
@@ -1132,7 +1132,7 @@ namespace Brivelin.CyApp
 		            ToolBase labelTool = mMainToolbar.Tools[A.MR.L(11750)];
 		            if(labelTool != null){
 		                labelTool.InstanceProps.Visible = DefaultableBoolean.True;
-		                am.Add(labelTool);
+		                mShownSubTools.Add(labelTool);
 		            }
 		            TextLabelTool.OnTextLabelHowLineClick(view);
 		        }
@@ -1601,14 +1601,14 @@ namespace Brivelin.CyApp
 		}
 
 		/// <summary>
-		/// Shows every tool in mMainToolbar whose key is among the given keys and adds it to am. Tools are
+		/// Shows every tool in mMainToolbar whose key is among the given keys and adds it to mShownSubTools. Tools are
 		/// visited in mMainToolbar order, and keys with no match are skipped.
 		/// </summary>
 		private void ShowSubTools(params string[] keys){
 		    foreach(ToolBase subTool in mMainToolbar.Tools){
 		        if(Array.IndexOf(keys, subTool.Key) >= 0){
 		            subTool.InstanceProps.Visible = DefaultableBoolean.True;
-		            am.Add(subTool);
+		            mShownSubTools.Add(subTool);
 		        }
 		    }
 		}
