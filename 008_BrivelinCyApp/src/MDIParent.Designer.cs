@@ -100,9 +100,9 @@ namespace Brivelin.CyApp
 		private readonly ArrayList mCustomViews = new ArrayList();		// custom views
 		private readonly ArrayList mPlugInMenuBars = new ArrayList();		// plug-in menus (MenuBarData)
 		private readonly List<KeyValuePair<string, ToolsData>> bf = new List<KeyValuePair<string, ToolsData>>();
-		private bool bd;		// view option state (tool 9462)
-		private bool bg;		// loading
-		private bool bi;		// first layout done
+		private bool mToolTipEnabled;		// view option state (tool 9462)
+		private bool mLoading;		// loading
+		private bool mFirstLayoutDone;		// first layout done
 		private string bj = string.Empty;	// last guide or measure family
 
 		// The names MDIParent.ClickBypass.cs's click handlers use: the modification category menu and its

@@ -555,9 +555,9 @@ namespace Brivelin.CyApp
 
         private void HandleLoaded(System.Object Sender, System.EventArgs e)
         {
-            // bg stays true for the whole load and is reset in finally. While it is set,
+            // mLoading stays true for the whole load and is reset in finally. While it is set,
             // MDIParent_Layout does nothing.
-            bg = true;
+            mLoading = true;
 
             SystemConfig.Initialize(this);
             Application.InitializeCoreTools();
@@ -665,7 +665,7 @@ namespace Brivelin.CyApp
             finally
             {
                 // set the flag false
-                bg = false;
+                mLoading = false;
             }
         }
 
@@ -810,13 +810,13 @@ namespace Brivelin.CyApp
 
         private void MDIParent_Layout(object sender, System.Windows.Forms.LayoutEventArgs e)
         {
-            if (bg == true)
+            if (mLoading == true)
                 return;
-            // bi makes the splash close and the plugin load and expiry reports run only on the
+            // mFirstLayoutDone makes the splash close and the plugin load and expiry reports run only on the
             // first layout after loading finishes.
-            if (bi == false)
+            if (mFirstLayoutDone == false)
             {
-                bi = true;
+                mFirstLayoutDone = true;
                 // The splash is given this window as owner before Activate, so closing it does not
                 // hand focus to another application.
                 if (SplashScreen.SplashForm != null)

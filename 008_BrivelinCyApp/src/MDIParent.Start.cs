@@ -102,11 +102,11 @@ namespace Brivelin.CyApp
 		}
 
 		/// <summary>
-		/// Whether the views show object tool tips: the state of the tool that records it (bd).
+		/// Whether the views show object tool tips: the state of the tool that records it (mToolTipEnabled).
 		/// </summary>
 		internal bool ToolTipEnabled
 		{
-			get { return bd; }
+			get { return mToolTipEnabled; }
 		}
 
 		#endregion Click dispatch

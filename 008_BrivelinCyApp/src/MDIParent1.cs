@@ -224,8 +224,8 @@ namespace Brivelin.CyApp
 		    if(command == A.MR.L(9462)){
 		        StateButtonTool stateButton = tool as StateButtonTool;
 		        if(stateButton != null && button == MouseButtons.Left){
-		            // Only records the checked state. Other code reads bd.
-		            bd = stateButton.Checked;
+		            // Only records the checked state. Other code reads mToolTipEnabled.
+		            mToolTipEnabled = stateButton.Checked;
 		        }
 		        return true;
 		    }
