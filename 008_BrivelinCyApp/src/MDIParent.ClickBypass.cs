@@ -257,15 +257,15 @@ namespace Brivelin.CyApp
                 }
                 else if (_ownerMenu.Key == MR.L(9215))
                 {
-                    // the File menu: the plug-ins' import entries, which AddPlugInMenuEntry keeps in au
-                    if (this.au == null) return false;
-                    _item = this.au.GetByKey(key) as PlugInMenuEntry;
+                    // the File menu: the plug-ins' import entries, which AddPlugInMenuEntry keeps in mFilePlugInEntries
+                    if (this.mFilePlugInEntries == null) return false;
+                    _item = this.mFilePlugInEntries.GetByKey(key) as PlugInMenuEntry;
                 }
                 else if (_ownerMenu.Key == MR.L(6296))
                 {
-                    // the Help menu: the plug-ins' help entries, kept in ay
-                    if (this.ay == null) return false;
-                    _item = this.ay.GetByKey(key) as PlugInMenuEntry;
+                    // the Help menu: the plug-ins' help entries, kept in mHelpPlugInEntries
+                    if (this.mHelpPlugInEntries == null) return false;
+                    _item = this.mHelpPlugInEntries.GetByKey(key) as PlugInMenuEntry;
                 }
                 // The click counts as handled only when the entry has an event handler. An unknown
                 // key or a missing collection returns false.

@@ -124,11 +124,11 @@ namespace Brivelin.CyApp
 		private Brivelin.CyCore.Collections.StringObjectDictionary m_pluginsToolButtons;
 		// The plug-in entries AddPlugInMenuEntry adds under the file, analysis, interval, wizard and help
 		// menus (made on the first entry of each).
-		private Brivelin.CyCore.Collections.StringObjectDictionary au;
-		private Brivelin.CyCore.Collections.StringObjectDictionary av;
-		private Brivelin.CyCore.Collections.StringObjectDictionary aw;
-		private Brivelin.CyCore.Collections.StringObjectDictionary ax;
-		private Brivelin.CyCore.Collections.StringObjectDictionary ay;	// the plug-ins' help entries
+		private Brivelin.CyCore.Collections.StringObjectDictionary mFilePlugInEntries;
+		private Brivelin.CyCore.Collections.StringObjectDictionary mAnalysisPlugInEntries;
+		private Brivelin.CyCore.Collections.StringObjectDictionary mIntervalPlugInEntries;
+		private Brivelin.CyCore.Collections.StringObjectDictionary mWizardPlugInEntries;
+		private Brivelin.CyCore.Collections.StringObjectDictionary mHelpPlugInEntries;	// the plug-ins' help entries
 
 		#endregion Fields the other parts name
 

@@ -355,15 +355,15 @@ namespace Brivelin.CyApp
             switch (menuEntry.Category)
             {
                 case MenuCategories.File:
-                    if (this.au == null)
+                    if (this.mFilePlugInEntries == null)
                     {
-                        this.au = new StringObjectDictionary();
+                        this.mFilePlugInEntries = new StringObjectDictionary();
                     }
-                    else if (this.au.ContainsKey(menuEntry.Key))
+                    else if (this.mFilePlugInEntries.ContainsKey(menuEntry.Key))
                     {
                         throw new BaseArgumentOutOfRangeException(MyResources.GetString("MDIParent_KeyOfPlugInMenuItemException"), MyResources.GetString("MDIParentForm_Parameter_Item"));
                     }
-                    this.au.Add(menuEntry.Key, menuEntry);
+                    this.mFilePlugInEntries.Add(menuEntry.Key, menuEntry);
 
                     PopupMenuTool tempTool = this.mMenuToolbar.Tools[A.MR.L(9215)] as PopupMenuTool;	// the File menu, keyed as the designer makes it
                     if (tempTool != null && ((int)menuEntry.SubCategory) == 110)
@@ -377,34 +377,34 @@ namespace Brivelin.CyApp
                     }
                     break;
                 case MenuCategories.PlugInAnalysisMenu:
-                    if (this.av == null)
+                    if (this.mAnalysisPlugInEntries == null)
                     {
-                        this.av = new StringObjectDictionary();
+                        this.mAnalysisPlugInEntries = new StringObjectDictionary();
                     }
-                    else if (this.av.ContainsKey(menuEntry.Key))
+                    else if (this.mAnalysisPlugInEntries.ContainsKey(menuEntry.Key))
                     {
                         throw new BaseArgumentOutOfRangeException(MyResources.GetString("MDIParent_KeyOfPlugInMenuItemException"), MyResources.GetString("MDIParent_ToolBase_AnalysisMenu"));
                     }
-                    this.av.Add(menuEntry.Key, menuEntry);
+                    this.mAnalysisPlugInEntries.Add(menuEntry.Key, menuEntry);
 
                     PopupMenuTool analysisTool = this.mMenuToolbar.Tools[MyResources.GetString("MDIParentForm_ToolBase_ANALYSIS")] as PopupMenuTool;
                     if (analysisTool != null && ((int)menuEntry.SubCategory) == 400)
                     {
                         popupTool = analysisTool;
-                        popupToolSepQ = this.av.Count == 1;
+                        popupToolSepQ = this.mAnalysisPlugInEntries.Count == 1;
                     }
                     break;
                 case MenuCategories.PlugInIntervalMenu:
-                    if (this.aw == null)
+                    if (this.mIntervalPlugInEntries == null)
                     {
-                        this.aw = new StringObjectDictionary();
+                        this.mIntervalPlugInEntries = new StringObjectDictionary();
                     }
-                    else if (this.aw.ContainsKey(menuEntry.Key))
+                    else if (this.mIntervalPlugInEntries.ContainsKey(menuEntry.Key))
                     {
                         throw new BaseArgumentOutOfRangeException(MyResources.GetString("MDIParent_KeyOfPlugInMenuItemException"), MyResources.GetString("MDIParentForm_Parameter_Item"));
                     }
 
-                    this.aw.Add(menuEntry.Key, menuEntry);
+                    this.mIntervalPlugInEntries.Add(menuEntry.Key, menuEntry);
 
                     PopupMenuTool intervalMenu = this.mMenuToolbar.Tools[MyResources.GetString("MDIParentForm_ToolBase_INTERVAL")] as PopupMenuTool;
                     if (intervalMenu != null)
@@ -447,15 +447,15 @@ namespace Brivelin.CyApp
                     }
                     break;
                 case MenuCategories.PlugInWizardMenu:
-                    if (this.ax == null)
+                    if (this.mWizardPlugInEntries == null)
                     {
-                        this.ax = new StringObjectDictionary();
+                        this.mWizardPlugInEntries = new StringObjectDictionary();
                     }
-                    else if (this.ax.ContainsKey(menuEntry.Key))
+                    else if (this.mWizardPlugInEntries.ContainsKey(menuEntry.Key))
                     {
                         throw new BaseArgumentOutOfRangeException(MyResources.GetString("MDIParent_KeyOfPlugInMenuItemException"), MyResources.GetString("MDIParentForm_Parameter_Item"));
                     }
-                    this.ax.Add(menuEntry.Key, menuEntry);
+                    this.mWizardPlugInEntries.Add(menuEntry.Key, menuEntry);
 
                     PopupMenuTool wizardTool = this.mMenuToolbar.Tools[MyResources.GetString("MDIParentForm_ToolBase_WIZARD")] as PopupMenuTool;
                     if (wizardTool != null && ((int)menuEntry.SubCategory) == 710)
@@ -469,21 +469,21 @@ namespace Brivelin.CyApp
                     }
                     break;
                 case MenuCategories.Help:
-                    if (this.ay == null)
+                    if (this.mHelpPlugInEntries == null)
                     {
-                        this.ay = new StringObjectDictionary();
+                        this.mHelpPlugInEntries = new StringObjectDictionary();
                     }
-                    else if (this.ay.ContainsKey(menuEntry.Key))
+                    else if (this.mHelpPlugInEntries.ContainsKey(menuEntry.Key))
                     {
                         throw new BaseArgumentOutOfRangeException(MyResources.GetString("MDIParent_KeyOfPlugInMenuItemException"), MyResources.GetString("MDIParentForm_Parameter_Item"));
                     }
-                    this.ay.Add(menuEntry.Key, menuEntry);
+                    this.mHelpPlugInEntries.Add(menuEntry.Key, menuEntry);
 
                     PopupMenuTool helpTool = this.mMenuToolbar.Tools[A.MR.L(6296)] as PopupMenuTool;	// the Help menu, keyed as the designer makes it
                     if (helpTool != null && menuEntry.SubCategory == SubMenuCategories.PlugInHelp)
                     {
                         popupTool = helpTool;
-                        popupToolSepQ = this.ay.Count == 1;
+                        popupToolSepQ = this.mHelpPlugInEntries.Count == 1;
                     }
                     break;
             } // switch (menuEntry.Category)
