@@ -99,7 +99,8 @@ namespace Brivelin.CyApp
 		private readonly Hashtable mCategoriesById = new Hashtable();		// categories by id
 		private readonly ArrayList mCustomViews = new ArrayList();		// custom views
 		private readonly ArrayList mPlugInMenuBars = new ArrayList();		// plug-in menus (MenuBarData)
-		private readonly List<KeyValuePair<string, ToolsData>> bf = new List<KeyValuePair<string, ToolsData>>();
+		// the tools ToolbarAddTool and MenuebarAddTool placed, by key (AddToolToCollection fills it)
+		private readonly List<KeyValuePair<string, ToolsData>> _toolsEntriesByToolID = new List<KeyValuePair<string, ToolsData>>();
 		private bool mToolTipEnabled;		// view option state (tool 9462)
 		private bool mLoading;		// loading
 		private bool mFirstLayoutDone;		// first layout done
@@ -116,8 +117,6 @@ namespace Brivelin.CyApp
 		private UltraToolbar m_ultraToolbarMenus { get { return mModificationToolbar; } }
 		private readonly List<KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>>> _toolsHandlers = new List<KeyValuePair<ToolBase, List<KeyValuePair<ToolBase, ToolsData>>>>();
 		private readonly List<FormExecutionV1> _menuEntryHandlers = new List<FormExecutionV1>();
-		// the tools ToolbarAddTool and MenuebarAddTool placed, by key (AddToolToCollection fills bf)
-		private List<KeyValuePair<string, ToolsData>> _toolsEntriesByToolID { get { return bf; } }
 		private Brivelin.CyCore.Collections.StringObjectDictionary m_contextMenus;
 		private Brivelin.CyCore.Collections.StringObjectDictionary m_contextSelectMenus;
 		private Brivelin.CyCore.Collections.StringObjectDictionary m_pluginsMenus;

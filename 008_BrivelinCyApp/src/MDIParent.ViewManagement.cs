@@ -103,10 +103,10 @@ namespace Brivelin.CyApp
 					actToolbar.Tools.Remove(tool);
 					this.MainToolbarsManager.Tools.Remove(tool);
 					
-					// The matching bf entry must have both a key equal to the tool key and a value
+					// The matching _toolsEntriesByToolID entry must have both a key equal to the tool key and a value
 					// whose ToolID has that same string form. An entry that matches only by key
 					// stays in the collection.
-					foreach (KeyValuePair<string, Brivelin.CyCore.PlugIn.ToolsData> helpToolsData in this.bf)
+					foreach (KeyValuePair<string, Brivelin.CyCore.PlugIn.ToolsData> helpToolsData in this._toolsEntriesByToolID)
 					{
 						if (helpToolsData.Key == null || helpToolsData.Key != tool.Key)
 						{
@@ -124,9 +124,9 @@ namespace Brivelin.CyApp
 						}
 
 						// The loop breaks right after the removal, so the enumerator is not
-						// advanced after bf has changed and the collection-modified exception is
+						// advanced after _toolsEntriesByToolID has changed and the collection-modified exception is
 						// avoided. At most one entry is removed.
-						this.bf.Remove(helpToolsData);
+						this._toolsEntriesByToolID.Remove(helpToolsData);
 						break;
 					}
 				}

@@ -346,7 +346,7 @@ namespace Brivelin.CyApp
                 tool.SharedProps.CustomizerCaption = toolDescriptor.ToolName;
 
                 //add new tool to ToolSetting
-                bf.Add(new KeyValuePair<string, ToolsData>(tool.Key, toolDescriptor));
+                _toolsEntriesByToolID.Add(new KeyValuePair<string, ToolsData>(tool.Key, toolDescriptor));
 
                 // Add the Tool object to the Tools collection.
                 if (!MainToolbarsManager.Tools.Exists(tool.Key))
