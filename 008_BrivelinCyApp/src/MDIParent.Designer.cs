@@ -104,7 +104,7 @@ namespace Brivelin.CyApp
 		private bool mToolTipEnabled;		// view option state (tool 9462)
 		private bool mLoading;		// loading
 		private bool mFirstLayoutDone;		// first layout done
-		private string bj = string.Empty;	// last guide or measure family
+		private string mParentKey = string.Empty;	// last guide or measure family
 
 		// The names MDIParent.ClickBypass.cs's click handlers use: the modification category menu and its
 		// toolbar (_bypass_this: the checked category's tools), the toolbar of the menu entry

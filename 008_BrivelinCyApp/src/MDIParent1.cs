@@ -485,7 +485,7 @@ namespace Brivelin.CyApp
 		            string next = FindCheckedSubToolKey(mShownSubTools, keys);
 		            if(next != null){
 		                // The recursive call keeps the group's tool and button. Leaf handlers use
-		                // only the button, the view and bj.
+		                // only the button, the view and mParentKey.
 		                return ExecuteToolCommand(next, tool, button, view, document);
 		            }
 		        }
@@ -543,14 +543,14 @@ namespace Brivelin.CyApp
 		        return true;
 		    }
 		    if(command == A.MR.L(10161) || command == A.MR.L(10180)){
-		        // bj records which guide family was chosen last. Both families share the same
-		        // eight sub-tools, and those sub-tools pass bj on so the guides code knows which
+		        // mParentKey records which guide family was chosen last. Both families share the same
+		        // eight sub-tools, and those sub-tools pass mParentKey on so the guides code knows which
 		        // family applies. It is set before the button test, so a right click updates it
 		        // too.
-		        bj = command;
+		        mParentKey = command;
 		        if(button == MouseButtons.Left){
 		            // Example: with the third key checked in mShownSubTools, a left click here re-dispatches
-		            // to that key, which calls OnGuideHow3Click(view, bj).
+		            // to that key, which calls OnGuideHow3Click(view, mParentKey).
 		            string[] keys = { A.MR.L(10201), A.MR.L(10220), A.MR.L(10239), A.MR.L(10258), A.MR.L(10277), A.MR.L(10296), A.MR.L(10315), A.MR.L(10334) };
 		            ShowSubTools(keys);
 		            string next = FindCheckedSubToolKey(mShownSubTools, keys);
@@ -562,104 +562,104 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(10201)){
 		        if(button == MouseButtons.Left){
-		            // bj is whatever the last family click stored. If no family was clicked yet,
+		            // mParentKey is whatever the last family click stored. If no family was clicked yet,
 		            // it holds its initial value.
-		            Brivelin.CyCore.Guides.Guides.OnGuideHow1Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideHow1Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10201), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10201), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10220)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideHow2Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideHow2Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10220), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10220), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10239)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideHow3Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideHow3Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10239), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10239), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10258)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideHow4Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideHow4Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10258), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10258), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10277)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideHow5Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideHow5Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10277), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10277), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10296)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideHow6Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideHow6Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10296), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10296), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10315)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideHow7Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideHow7Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10315), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10315), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10334)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideHow8Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideHow8Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10334), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10334), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10353)){
 		        // A single-variant family. The sub-tool is revealed and the action starts at once,
 		        // without looking for a checked sub-tool.
-		        bj = command;
+		        mParentKey = command;
 		        if(button == MouseButtons.Left){
 		            ToolBase rectTool = mMainToolbar.Tools[A.MR.L(10372)];
 		            if(rectTool != null){
 		                rectTool.InstanceProps.Visible = DefaultableBoolean.True;
 		                mShownSubTools.Add(rectTool);
 		            }
-		            Brivelin.CyCore.Guides.Guides.OnGuideRectHow1Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideRectHow1Click(view, mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10372)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideRectHow1Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideRectHow1Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10372), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10372), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10399)){
-		        // Sets bj for the circle sub-tools in the same way as the other guide families.
-		        bj = command;
+		        // Sets mParentKey for the circle sub-tools in the same way as the other guide families.
+		        mParentKey = command;
 		        if(button == MouseButtons.Left){
 		            string[] keys = { A.MR.L(10422), A.MR.L(10453), A.MR.L(10484), A.MR.L(10515), A.MR.L(10546), A.MR.L(10577) };
 		            ShowSubTools(keys);
@@ -672,61 +672,61 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(10422)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideCircleHow1Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideCircleHow1Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10422), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10422), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10453)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideCircleHow2Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideCircleHow2Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10453), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10453), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10484)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideCircleHow3Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideCircleHow3Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10484), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10484), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10515)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideCircleHow4Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideCircleHow4Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10515), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10515), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10546)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideCircleHow5Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideCircleHow5Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10546), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10546), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10577)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideCircleHow6Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideCircleHow6Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10577), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10577), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10608)){
-		        // Sets bj for the ellipse sub-tools.
-		        bj = command;
+		        // Sets mParentKey for the ellipse sub-tools.
+		        mParentKey = command;
 		        if(button == MouseButtons.Left){
 		            string[] keys = { A.MR.L(10633), A.MR.L(10666), A.MR.L(10699) };
 		            ShowSubTools(keys);
@@ -739,34 +739,34 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(10633)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideEllipseHow1Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideEllipseHow1Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10633), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10633), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10666)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideEllipseHow2Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideEllipseHow2Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10666), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10666), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10699)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideEllipseHow3Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideEllipseHow3Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10699), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10699), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10732)){
-		        // Sets bj for the twelve 3D guide sub-tools.
-		        bj = command;
+		        // Sets mParentKey for the twelve 3D guide sub-tools.
+		        mParentKey = command;
 		        if(button == MouseButtons.Left){
 		            string[] keys = { A.MR.L(10755), A.MR.L(10778), A.MR.L(10801), A.MR.L(10824), A.MR.L(10847), A.MR.L(10870), A.MR.L(10893), A.MR.L(10916), A.MR.L(10939), A.MR.L(10962), A.MR.L(10987), A.MR.L(11012) };
 		            ShowSubTools(keys);
@@ -779,109 +779,109 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(10755)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow1Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow1Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10755), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10755), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10778)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow2Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow2Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10778), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10778), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10801)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow3Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow3Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10801), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10801), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10824)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow4Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow4Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10824), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10824), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10847)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow5Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow5Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10847), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10847), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10870)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow6Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow6Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10870), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10870), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10893)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow7Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow7Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10893), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10893), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10916)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow8Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow8Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10916), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10916), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10939)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow9Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow9Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10939), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10939), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10962)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow10Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow10Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10962), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10962), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(10987)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow11Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow11Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10987), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(10987), mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(11012)){
 		        if(button == MouseButtons.Left){
-		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow12Click(view, bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuideGuide3DHow12Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(11012), bj);
+		            Brivelin.CyCore.Guides.Guides.OnGuidesHowRightClick(view, A.MR.L(11012), mParentKey);
 		        }
 		        return true;
 		    }
@@ -899,9 +899,9 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(11060)){
 		        if(button == MouseButtons.Left){
-		            // bj is set only on a left click. A right click on a family leaves the
+		            // mParentKey is set only on a left click. A right click on a family leaves the
 		            // previous context in place.
-		            bj = A.MR.L(11060);
+		            mParentKey = A.MR.L(11060);
 		            string[] keys = { A.MR.L(11245), A.MR.L(11288), A.MR.L(11331) };
 		            ShowSubTools(keys);
 		            string next = FindCheckedSubToolKey(mShownSubTools, keys);
@@ -916,7 +916,7 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(11095)){
 		        if(button == MouseButtons.Left){
-		            bj = A.MR.L(11095);
+		            mParentKey = A.MR.L(11095);
 		            string[] keys = { A.MR.L(11374), A.MR.L(11415), A.MR.L(11456) };
 		            ShowSubTools(keys);
 		            string next = FindCheckedSubToolKey(mShownSubTools, keys);
@@ -936,11 +936,11 @@ namespace Brivelin.CyApp
 		                measureTool.InstanceProps.Visible = DefaultableBoolean.True;
 		                mShownSubTools.Add(measureTool);
 		            }
-		            // bj is set to a key of its own, not the family key. The matching sub-tool
+		            // mParentKey is set to a key of its own, not the family key. The matching sub-tool
 		            // below sets the same value, so both paths give the measure code the same
 		            // context.
-		            bj = A.MR.L(12034);
-		            Measures.OnMeasureHow1Click(view, bj);
+		            mParentKey = A.MR.L(12034);
+		            Measures.OnMeasureHow1Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
 		            Measures.OnMeasureRightClick(view, A.MR.L(11128));
@@ -954,8 +954,8 @@ namespace Brivelin.CyApp
 		                measureTool.InstanceProps.Visible = DefaultableBoolean.True;
 		                mShownSubTools.Add(measureTool);
 		            }
-		            bj = A.MR.L(12071);
-		            Measures.OnMeasureHow1Click(view, bj);
+		            mParentKey = A.MR.L(12071);
+		            Measures.OnMeasureHow1Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
 		            Measures.OnMeasureRightClick(view, A.MR.L(11165));
@@ -964,7 +964,7 @@ namespace Brivelin.CyApp
 		    }
 		    if(command == A.MR.L(11202)){
 		        if(button == MouseButtons.Left){
-		            bj = A.MR.L(11202);
+		            mParentKey = A.MR.L(11202);
 		            string[] keys = { A.MR.L(11587), A.MR.L(11638) };
 		            ShowSubTools(keys);
 		            string next = FindCheckedSubToolKey(mShownSubTools, keys);
@@ -978,123 +978,123 @@ namespace Brivelin.CyApp
 		        return true;
 		    }
 		    if(command == A.MR.L(11245)){
-		        // Falls back to the parent family only when bj is empty. A non-empty bj left by
+		        // Falls back to the parent family only when mParentKey is empty. A non-empty mParentKey left by
 		        // any earlier family click, including a guide family, is used as it is.
-		        if(bj == string.Empty){
-		            bj = A.MR.L(11060);
+		        if(mParentKey == string.Empty){
+		            mParentKey = A.MR.L(11060);
 		        }
 		        if(button == MouseButtons.Left){
-		            Measures.OnMeasureHow1Click(view, bj);
+		            Measures.OnMeasureHow1Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Measures.OnMeasureHow1RightClick(view, bj);
+		            Measures.OnMeasureHow1RightClick(view, mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(11288)){
-		        if(bj == string.Empty){
-		            bj = A.MR.L(11060);
+		        if(mParentKey == string.Empty){
+		            mParentKey = A.MR.L(11060);
 		        }
 		        if(button == MouseButtons.Left){
-		            Measures.OnMeasureHow2Click(view, bj);
+		            Measures.OnMeasureHow2Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Measures.OnMeasureHow2RightClick(view, bj);
+		            Measures.OnMeasureHow2RightClick(view, mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(11331)){
-		        if(bj == string.Empty){
-		            bj = A.MR.L(11060);
+		        if(mParentKey == string.Empty){
+		            mParentKey = A.MR.L(11060);
 		        }
 		        if(button == MouseButtons.Left){
-		            Measures.OnMeasureHow3Click(view, bj);
+		            Measures.OnMeasureHow3Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Measures.OnMeasureHow3RightClick(view, bj);
+		            Measures.OnMeasureHow3RightClick(view, mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(11374)){
-		        if(bj == string.Empty){
-		            bj = A.MR.L(11095);
+		        if(mParentKey == string.Empty){
+		            mParentKey = A.MR.L(11095);
 		        }
 		        if(button == MouseButtons.Left){
-		            Measures.OnMeasureHow1Click(view, bj);
+		            Measures.OnMeasureHow1Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Measures.OnMeasureHow1RightClick(view, bj);
+		            Measures.OnMeasureHow1RightClick(view, mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(11415)){
-		        if(bj == string.Empty){
-		            bj = A.MR.L(11095);
+		        if(mParentKey == string.Empty){
+		            mParentKey = A.MR.L(11095);
 		        }
 		        if(button == MouseButtons.Left){
-		            Measures.OnMeasureHow2Click(view, bj);
+		            Measures.OnMeasureHow2Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Measures.OnMeasureHow2RightClick(view, bj);
+		            Measures.OnMeasureHow2RightClick(view, mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(11456)){
-		        if(bj == string.Empty){
-		            bj = A.MR.L(11095);
+		        if(mParentKey == string.Empty){
+		            mParentKey = A.MR.L(11095);
 		        }
 		        if(button == MouseButtons.Left){
-		            Measures.OnMeasureHow3Click(view, bj);
+		            Measures.OnMeasureHow3Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Measures.OnMeasureHow3RightClick(view, bj);
+		            Measures.OnMeasureHow3RightClick(view, mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(11497)){
 		        // Forces the same context as its family button before acting, so this sub-tool
 		        // never depends on the last family clicked.
-		        bj = A.MR.L(12034);
+		        mParentKey = A.MR.L(12034);
 		        if(button == MouseButtons.Left){
-		            Measures.OnMeasureHow1Click(view, bj);
+		            Measures.OnMeasureHow1Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Measures.OnMeasureHow1RightClick(view, bj);
+		            Measures.OnMeasureHow1RightClick(view, mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(11542)){
 		        // Same for the other single-variant measure.
-		        bj = A.MR.L(12071);
+		        mParentKey = A.MR.L(12071);
 		        if(button == MouseButtons.Left){
-		            Measures.OnMeasureHow1Click(view, bj);
+		            Measures.OnMeasureHow1Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Measures.OnMeasureHow1RightClick(view, bj);
+		            Measures.OnMeasureHow1RightClick(view, mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(11587)){
-		        if(bj == string.Empty){
-		            bj = A.MR.L(11202);
+		        if(mParentKey == string.Empty){
+		            mParentKey = A.MR.L(11202);
 		        }
 		        if(button == MouseButtons.Left){
-		            Measures.OnMeasureHow1Click(view, bj);
+		            Measures.OnMeasureHow1Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Measures.OnMeasureHow1RightClick(view, bj);
+		            Measures.OnMeasureHow1RightClick(view, mParentKey);
 		        }
 		        return true;
 		    }
 		    if(command == A.MR.L(11638)){
-		        if(bj == string.Empty){
-		            bj = A.MR.L(11202);
+		        if(mParentKey == string.Empty){
+		            mParentKey = A.MR.L(11202);
 		        }
 		        if(button == MouseButtons.Left){
-		            Measures.OnMeasureHow2Click(view, bj);
+		            Measures.OnMeasureHow2Click(view, mParentKey);
 		        }
 		        else if(button == MouseButtons.Right){
-		            Measures.OnMeasureHow2RightClick(view, bj);
+		            Measures.OnMeasureHow2RightClick(view, mParentKey);
 		        }
 		        return true;
 		    }
