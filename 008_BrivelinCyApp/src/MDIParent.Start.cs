@@ -122,18 +122,6 @@ namespace Brivelin.CyApp
 
 		#region The readable helpers under the names the other parts call
 
-		private void M() { UpdateSettingsTools(); }
-
-		private void L(ToolBase tool, bool keepHidden, bool enabled, bool visible, bool includeMenus, ArrayList excludedKeys)
-		{
-			SetToolState(tool, keepHidden, enabled, visible, includeMenus, excludedKeys);
-		}
-
-		private void L(ToolBase checkedTool, UltraToolbar toolbar, bool visibleOnly)
-		{
-			CheckToolInGroup(checkedTool, toolbar, visibleOnly);
-		}
-
 		private void ExecuteItemClick(ToolBase checkedTool, UltraToolbar toolbar, bool visibleOnly)
 		{
 			CheckToolInGroup(checkedTool, toolbar, visibleOnly);
@@ -147,31 +135,6 @@ namespace Brivelin.CyApp
 		private void SetCurrentViewToggles(bool enabled, ViewMap3D viewMap)
 		{
 			UpdateViewTools(enabled, viewMap);
-		}
-
-		private void L(ref bool firstOneInGroup, ImageList imageList, ToolsData toolsEntry)
-		{
-			_CreateNewToolFromToolsData(ref firstOneInGroup, imageList, toolsEntry);
-		}
-
-		private void L(ImageList imageList, ToolsData toolsEntry)
-		{
-			_CreateMoreToolsForPopupMenuRecursively(imageList, toolsEntry);
-		}
-
-		private void L(ImageList imageList, ToolsData toolsEntry, bool setChecked)
-		{
-			_CreateMoreToolsForPopupMenu(imageList, toolsEntry, setChecked);
-		}
-
-		private void P(bool enableOrDisable)
-		{
-			_DoDocumentRelatedEnableOrDisable(enableOrDisable);
-		}
-
-		private object P(ToolBase tool, MouseButtons button)
-		{
-			return ToolbarToolOnMouseDown(tool, button);
 		}
 
 		private void InitializeApplicationMRU()

@@ -60,7 +60,7 @@ namespace Brivelin.CyApp
 				{
 					// With no documents the tool mSingleViewTool is cleared in both the mCategoriesToolbar and mCategoryToolsToolbar groups and
 					// unchecked.
-					L(this.mSingleViewTool, this.mCategoryToolsToolbar, false);
+					CheckToolInGroup(this.mSingleViewTool, this.mCategoryToolsToolbar, false);
 					this.mSingleViewTool.Checked = false;
 				}
 
@@ -106,7 +106,7 @@ namespace Brivelin.CyApp
 				{
 					foreach(ToolBase tbase in mMenuToolbar.Tools)
 					{
-						L(tbase,false,haveDevs,true,false,toolKeys);
+						SetToolState(tbase,false,haveDevs,true,false,toolKeys);
 					}
 				}
 				#endregion
@@ -119,15 +119,15 @@ namespace Brivelin.CyApp
 						// empty, even with documents open.
 						if((tbase.Key==cidCatalog && this.mListBox1.Items.Count==0) || (tbase.Key==cidGui && this.mListBox2.Items.Count==0))
 						{
-							L(tbase,true,false,true,false,toolKeys);
+							SetToolState(tbase,true,false,true,false,toolKeys);
 						}
 						else
 						{
-							L(tbase,true,haveDevs,true,false,toolKeys);
+							SetToolState(tbase,true,haveDevs,true,false,toolKeys);
 						}
 					}
 					if(haveDevs)
-						M();
+						UpdateSettingsTools();
 				}
 				#endregion
 				#region Window menu items
@@ -135,7 +135,7 @@ namespace Brivelin.CyApp
 				{
 					foreach(ToolBase tbase in mAppViewControlToolbar.Tools )
 					{
-						L(tbase, true, haveDevs, true, false, null);
+						SetToolState(tbase, true, haveDevs, true, false, null);
 					}
 				}
 				#endregion
@@ -148,7 +148,7 @@ namespace Brivelin.CyApp
 						scaleToolKeys.Add(cidTools_Reports);
 					foreach(ToolBase tbase in mCategoryToolsToolbar.Tools)
 					{
-						L(tbase,true,haveDevs,true,true,scaleToolKeys);
+						SetToolState(tbase,true,haveDevs,true,true,scaleToolKeys);
 					}
 				}
 				#endregion
@@ -158,7 +158,7 @@ namespace Brivelin.CyApp
 				{
 					foreach(ToolBase tbase in mMainToolbar.Tools)
 					{
-						L(tbase,true,haveDevs,false,true,null);
+						SetToolState(tbase,true,haveDevs,false,true,null);
 					}
 
 					this.mShownSubTools.Clear();
@@ -208,7 +208,7 @@ namespace Brivelin.CyApp
 
 					foreach(ToolBase tbase in mCategoriesToolbar.Tools)
 					{
-						L(tbase, true, haveDevs, true, true, keyDev);
+						SetToolState(tbase, true, haveDevs, true, true, keyDev);
 					}
 
 					#region Make first category selected
@@ -229,9 +229,9 @@ namespace Brivelin.CyApp
 					}
 					if (usable != null)
 					{
-						L(usable, this.mCategoriesToolbar, false);
+						CheckToolInGroup(usable, this.mCategoriesToolbar, false);
 
-						L(usable, this.mCategoryToolsToolbar, false);
+						CheckToolInGroup(usable, this.mCategoryToolsToolbar, false);
 
 						// The popup tool mCategoryChooser shows the image and caption of the selected category.
 						this.mCategoryChooser.SharedProps.AppearancesSmall.Appearance.Image = 
@@ -256,7 +256,7 @@ namespace Brivelin.CyApp
 
 				if (mPlugInMenusToolbar != null)
 				{
-					P(haveDevs);
+					_DoDocumentRelatedEnableOrDisable(haveDevs);
 				}
 			}
 			finally
@@ -571,7 +571,7 @@ namespace Brivelin.CyApp
 				bool firstToolGroup = true;
 				foreach(ToolsData toolData in categoryToolData.CategoryTools)
 				{
-					L(ref firstToolGroup, categoryToolData.CategoryAndToolsImageList, toolData);
+					_CreateNewToolFromToolsData(ref firstToolGroup, categoryToolData.CategoryAndToolsImageList, toolData);
 				}
 				#endregion
 			}
@@ -629,7 +629,7 @@ namespace Brivelin.CyApp
 
 					// Tools added later are never treated as the first tool group.
 					bool firstToolGroup = false;
-					this.L(ref firstToolGroup, categoryData.CategoryAndToolsImageList, toolData);
+					this._CreateNewToolFromToolsData(ref firstToolGroup, categoryData.CategoryAndToolsImageList, toolData);
 					return;
 				}
 
@@ -717,13 +717,13 @@ namespace Brivelin.CyApp
 					// Check if sub-items need to be handled.
 					if(toolData.SubOrHowTools!=null)
 					{
-						L(categoryData.CategoryAndToolsImageList, toolData);
+						_CreateMoreToolsForPopupMenuRecursively(categoryData.CategoryAndToolsImageList, toolData);
 					}
 				}
 				else
 				{
 					// Add only to the popup menus.
-					L(categoryData.CategoryAndToolsImageList, toolData, isNew);
+					_CreateMoreToolsForPopupMenu(categoryData.CategoryAndToolsImageList, toolData, isNew);
 				}
 			}
 			finally

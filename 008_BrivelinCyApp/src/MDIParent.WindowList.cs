@@ -214,7 +214,7 @@ namespace Brivelin.CyApp
 
         /// <summary>
         /// Returns true only when the tool is marked FUNCTION_NOT_AVAILABLE, after showing the
-        /// message. Callers should then skip running the tool. A string from P gives a specific
+        /// message. Callers should then skip running the tool. A string from ToolbarToolOnMouseDown gives a specific
         /// message, and any other result uses the generic one.
         /// </summary>
         private bool HandleFunctionNotAvailable(ToolBase tool, System.Windows.Forms.MouseButtons button)
@@ -228,7 +228,7 @@ namespace Brivelin.CyApp
                     eToolBarSetting q = e.setting;
                     if (q == eToolBarSetting.FUNCTION_NOT_AVAILABLE)
                     {
-                        string os = P(tool, button) as string;
+                        string os = ToolbarToolOnMouseDown(tool, button) as string;
                         if (os != null)
                         {
                             Document.ShowFunctionNotAvailable(os);

@@ -269,9 +269,9 @@ namespace Brivelin.CyApp
 		    if(command == A.MR.L(6119)){
 		        if(button == MouseButtons.Left){
 		            Brivelin.CyCore.Application.Settings.ShowDialog(this, (DialogCreateFlags)6);
-		            // M refreshes the UI after the settings dialog closes, because the dialog may
+		            // UpdateSettingsTools refreshes the UI after the settings dialog closes, because the dialog may
 		            // have changed settings the toolbar mirrors.
-		            M();
+		            UpdateSettingsTools();
 		        }
 		        return true;
 		    }
@@ -304,7 +304,7 @@ namespace Brivelin.CyApp
 		        else if(button == MouseButtons.Right){
 		            // Right click opens the settings dialog at page index 1 instead of toggling.
 		            Brivelin.CyCore.Application.Settings.ShowDialog(this, (DialogCreateFlags)6, 1);
-		            M();
+		            UpdateSettingsTools();
 		        }
 		        return true;
 		    }
@@ -320,7 +320,7 @@ namespace Brivelin.CyApp
 		        }
 		        else if(button == MouseButtons.Right){
 		            Brivelin.CyCore.Application.Settings.ShowDialog(this, (DialogCreateFlags)6, 3);
-		            M();
+		            UpdateSettingsTools();
 		        }
 		        return true;
 		    }
