@@ -185,7 +185,7 @@ namespace Brivelin.CyApp
                 if (this.mViewControlToolbar.Tools[A.MR.L(5999)] is StateButtonTool guidesTool)
                     guidesTool.Checked = Brivelin.CyCore.Application.Settings.Common.ShowGuides;
 
-                this.WL();
+                this.UpdateActiveViewToggles();
             }
             finally
             {

@@ -71,7 +71,7 @@ namespace Brivelin.CyApp
 		/// <summary>
 		/// The 3D view toggles follow the active view once the settings toggles are synced.
 		/// </summary>
-		private void WL()
+		private void UpdateActiveViewToggles()
 		{
 			View3D view3D = ActiveMdiChild as View3D;
 			SetCurrentViewToggles(view3D != null, view3D != null ? view3D.ViewMap as Brivelin.CyCore.ViewMap3D : null);
