@@ -13,7 +13,7 @@ namespace A
     internal abstract class JM
     {
         /// <returns>The facing rafter pairs of the group.</returns>
-        public abstract LM L();
+        public abstract RafterPairList L();
 
         /// <returns>True if the group holds the section.</returns>
         public abstract bool Contains(RoofSection section);

@@ -14,9 +14,9 @@ namespace A
             mSection = section;
         }
 
-        public override LM L()
+        public override RafterPairList L()
         {
-            return new LM();
+            return new RafterPairList();
         }
 
         public override bool Contains(RoofSection section)

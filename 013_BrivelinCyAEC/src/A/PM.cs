@@ -38,9 +38,9 @@ namespace A
             return section != null && (section.Equals(mp) || mOpposite.Contains(section));
         }
 
-        public override LM L()
+        public override RafterPairList L()
         {
-            LM pairs = new LM();
+            RafterPairList pairs = new RafterPairList();
             foreach (RoofCrease crease in mp.RoofCreases)
             {
                 if (crease.RafterAxisField == null)
@@ -61,7 +61,7 @@ namespace A
                             RayXYZ facing = Facing(rafter, crease2.RafterAxisField, tolerance);
                             if (facing != null)
                             {
-                                pairs.Add(new ZM(crease, rafter, crease2, facing));
+                                pairs.Add(new RafterPair(crease, rafter, crease2, facing));
                             }
                         }
                     }

@@ -90,13 +90,13 @@ namespace A
 
         // Computes the collar beam axes of the section pairs.
         // A collar beam lacking one of its end planes is skipped if it crosses an axis already collected.
-        private void ComputeCollarBeams(TemplateCollarBeam collarBeam, LM pairs, ref RayXYZArray collarAxes)
+        private void ComputeCollarBeams(TemplateCollarBeam collarBeam, RafterPairList pairs, ref RayXYZArray collarAxes)
         {
             eCollarBeamPos eCollarBeamPos = mRoofElement.RoofProps.DefaultCrease.CollarBeamOpt;
             double width = collarBeam.Width;
             double upHeight = collarBeam.UpHeight;
             double upHeight2 = collarBeam.UpHeight;
-            foreach (ZM zm in pairs)
+            foreach (RafterPair zm in pairs)
             {
                 PlanePN planePN = zm.L(zm.mi, upHeight, upHeight2);
                 PlanePN planePN2 = zm.L(zm.M, upHeight, upHeight2);
@@ -2605,7 +2605,7 @@ namespace A
                     }
                 }
                 RoofCrease defaultCrease = mRoofElement.RoofProps.DefaultCrease;
-                LM lm = new LM();
+                RafterPairList lm = new RafterPairList();
                 RayXYZArray rayXYZArray = new RayXYZArray();
                 TemplateCollarBeam templateCollarBeam = new TemplateCollarBeam();
                 templateCollarBeam.UpHeight = defaultCrease.CollarBeamHeightBE;
@@ -2618,7 +2618,7 @@ namespace A
                     JM jm2 = (JM)obj;
                     if (jm2 is PM)
                     {
-                        LM lm2 = jm2.L();
+                        RafterPairList lm2 = jm2.L();
                         lm.L(lm2);
                         ComputeCollarBeams(templateCollarBeam, lm2, ref rayXYZArray);
                     }

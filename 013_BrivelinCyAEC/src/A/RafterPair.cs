@@ -9,7 +9,7 @@ namespace A
     /// line from the first to the second (at height 0), mk the horizontal direction across it
     /// (along the ridge), by which collar beams beside the rafters are shifted.
     /// </summary>
-    internal class ZM
+    internal class RafterPair
     {
         public RoofCrease mi;
 
@@ -19,7 +19,7 @@ namespace A
 
         public Vector3 mk;
 
-        public ZM(RoofCrease firstCrease, RayXYZ firstRafter, RoofCrease secondCrease, RayXYZ secondRafter)
+        public RafterPair(RoofCrease firstCrease, RayXYZ firstRafter, RoofCrease secondCrease, RayXYZ secondRafter)
         {
             mi = firstCrease;
             M = secondCrease;

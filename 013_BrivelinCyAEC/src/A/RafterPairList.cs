@@ -3,14 +3,14 @@ using System.Collections;
 namespace A
 {
     /// <summary>
-    /// The facing rafter pairs (ZM) of a roof, between which collar beams run.
+    /// The facing rafter pairs (RafterPair) of a roof, between which collar beams run.
     /// </summary>
-    internal class LM : ArrayList
+    internal class RafterPairList : ArrayList
     {
         /// <summary>
         /// Takes over the pairs of another list.
         /// </summary>
-        public void L(LM pairs)
+        public void L(RafterPairList pairs)
         {
             if (pairs != null)
             {
