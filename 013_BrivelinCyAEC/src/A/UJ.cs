@@ -2246,7 +2246,7 @@ namespace A
                 {
                     Matrix34 m = Matrix34.Invert(roofCrease.GetMatrix());
                     Poly3List poly3List = new Poly3List();
-                    JM.M(m, roofCrease, poly3List);
+                    RoofSectionGroup.M(m, roofCrease, poly3List);
                     Poly3List poly3List2 = new Poly3List();
                     Poly2List poly2List = new Poly2List();
                     foreach (object obj in poly3List)
@@ -2570,7 +2570,7 @@ namespace A
         {
             try
             {
-                TM tm = new TM();
+                RoofSectionGroupList tm = new RoofSectionGroupList();
                 RoofSectionList roofSections = mRoofElement.RoofProps.RoofSections;
                 foreach (RoofSection roofSection in roofSections)
                 {
@@ -2578,14 +2578,14 @@ namespace A
                     // exists, the other section is added to it.
                     if (roofSection.OppositeSection != null)
                     {
-                        JM jm = tm.acn(roofSection, roofSection.OppositeSection);
+                        RoofSectionGroup jm = tm.acn(roofSection, roofSection.OppositeSection);
                         if (jm == null)
                         {
                             int num = tm.L(roofSection, roofSection.OppositeSection);
                         }
                         else
                         {
-                            PM pm = jm as PM;
+                            OppositeSectionsGroup pm = jm as OppositeSectionsGroup;
                             if (pm != null)
                             {
                                 if (!roofSection.Equals(pm.mp))
@@ -2601,7 +2601,7 @@ namespace A
                 {
                     if (roofSection2.OppositeSection == null)
                     {
-                        tm.L(new MM(roofSection2));
+                        tm.L(new SingleSectionGroup(roofSection2));
                     }
                 }
                 RoofCrease defaultCrease = mRoofElement.RoofProps.DefaultCrease;
@@ -2615,8 +2615,8 @@ namespace A
                 // afterwards.
                 foreach (object obj in tm)
                 {
-                    JM jm2 = (JM)obj;
-                    if (jm2 is PM)
+                    RoofSectionGroup jm2 = (RoofSectionGroup)obj;
+                    if (jm2 is OppositeSectionsGroup)
                     {
                         RafterPairList lm2 = jm2.L();
                         lm.L(lm2);
@@ -2625,8 +2625,8 @@ namespace A
                 }
                 foreach (object obj2 in tm)
                 {
-                    JM jm3 = (JM)obj2;
-                    if (!(jm3 is PM))
+                    RoofSectionGroup jm3 = (RoofSectionGroup)obj2;
+                    if (!(jm3 is OppositeSectionsGroup))
                     {
                         lm.L(jm3.L());
                     }

@@ -4,14 +4,14 @@ using Brivelin.CyAEC.Elements.Roof;
 namespace A
 {
     /// <summary>
-    /// The section groups (JM) of a roof, each section pair registered once.
+    /// The section groups (RoofSectionGroup) of a roof, each section pair registered once.
     /// </summary>
-    internal class TM : ArrayList
+    internal class RoofSectionGroupList : ArrayList
     {
         /// <returns>The group holding both sections, or null.</returns>
-        public JM acn(RoofSection section, RoofSection opposite)
+        public RoofSectionGroup acn(RoofSection section, RoofSection opposite)
         {
-            foreach (JM group in this)
+            foreach (RoofSectionGroup group in this)
             {
                 if (group.Contains(section) && group.Contains(opposite))
                 {
@@ -26,10 +26,10 @@ namespace A
         /// </summary>
         public int L(RoofSection section, RoofSection opposite)
         {
-            return Add(new PM(section, opposite));
+            return Add(new OppositeSectionsGroup(section, opposite));
         }
 
-        public int L(JM group)
+        public int L(RoofSectionGroup group)
         {
             return Add(group);
         }

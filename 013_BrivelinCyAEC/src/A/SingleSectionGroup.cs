@@ -5,11 +5,11 @@ namespace A
     /// <summary>
     /// A roof section without an opposite one: it has no facing rafters, so no collar beams.
     /// </summary>
-    internal class MM : JM
+    internal class SingleSectionGroup : RoofSectionGroup
     {
         private RoofSection mSection;
 
-        public MM(RoofSection section)
+        public SingleSectionGroup(RoofSection section)
         {
             mSection = section;
         }

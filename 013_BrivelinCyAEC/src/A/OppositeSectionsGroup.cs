@@ -10,13 +10,13 @@ namespace A
     /// A roof section (mp) and the sections opposite it. Facing rafters are rafter axes of a
     /// crease of each side whose plan lines run against each other on one line.
     /// </summary>
-    internal class PM : JM
+    internal class OppositeSectionsGroup : RoofSectionGroup
     {
         public RoofSection mp;
 
         private ArrayList mOpposite = new ArrayList();
 
-        public PM(RoofSection section, RoofSection opposite)
+        public OppositeSectionsGroup(RoofSection section, RoofSection opposite)
         {
             mp = section;
             M(opposite);

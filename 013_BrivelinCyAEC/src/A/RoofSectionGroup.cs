@@ -7,10 +7,10 @@ using Brivelin.CyAEC.Elements.Roof;
 namespace A
 {
     /// <summary>
-    /// A group of roof sections registered for collar beams (TM): a pair of opposite sections
-    /// (PM) or a section alone (MM).
+    /// A group of roof sections registered for collar beams (RoofSectionGroupList): a pair of opposite sections
+    /// (OppositeSectionsGroup) or a section alone (SingleSectionGroup).
     /// </summary>
-    internal abstract class JM
+    internal abstract class RoofSectionGroup
     {
         /// <returns>The facing rafter pairs of the group.</returns>
         public abstract RafterPairList L();
