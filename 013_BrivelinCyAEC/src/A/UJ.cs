@@ -155,7 +155,7 @@ namespace A
                 {
                 case eCollarBeamPos.Central:
                 {
-                    rayXYZ.Tag = new SJ(planePN, planePN2);
+                    rayXYZ.Tag = new CollarBeamEndPlanes(planePN, planePN2);
                     collarAxes.Add(rayXYZ);
                     break;
                 }
@@ -166,23 +166,23 @@ namespace A
                     RayXYZ rayXYZ3 = new RayXYZ(rayXYZ);
                     rayXYZ3.Org += zm.mk * width;
                     rayXYZ.Org -= zm.mk * width;
-                    rayXYZ.Tag = new SJ(planePN, planePN2);
+                    rayXYZ.Tag = new CollarBeamEndPlanes(planePN, planePN2);
                     collarAxes.Add(rayXYZ);
-                    rayXYZ3.Tag = new SJ(planePN, planePN2);
+                    rayXYZ3.Tag = new CollarBeamEndPlanes(planePN, planePN2);
                     collarAxes.Add(rayXYZ3);
                     break;
                 }
                 case eCollarBeamPos.Left:
                 {
                     rayXYZ.Org += zm.mk * width;
-                    rayXYZ.Tag = new SJ(planePN, planePN2);
+                    rayXYZ.Tag = new CollarBeamEndPlanes(planePN, planePN2);
                     collarAxes.Add(rayXYZ);
                     break;
                 }
                 default:
                 {
                     rayXYZ.Org -= zm.mk * width;
-                    rayXYZ.Tag = new SJ(planePN, planePN2);
+                    rayXYZ.Tag = new CollarBeamEndPlanes(planePN, planePN2);
                     collarAxes.Add(rayXYZ);
                     break;
                 }
@@ -2657,7 +2657,7 @@ namespace A
                         {
                             ncNode2.Typ = 10010;
                             ncNode2.Tag = rayXYZ;
-                            SJ sj = rayXYZ.Tag as SJ;
+                            CollarBeamEndPlanes sj = rayXYZ.Tag as CollarBeamEndPlanes;
                             if (sj != null)
                             {
                                 // The saw points lie half a length before the start and half a

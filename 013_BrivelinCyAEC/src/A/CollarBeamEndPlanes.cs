@@ -5,13 +5,13 @@ namespace A
     /// <summary>
     /// The two end planes of a collar beam axis (its Tag): L cuts the start, M the end.
     /// </summary>
-    internal class SJ
+    internal class CollarBeamEndPlanes
     {
         public PlanePN L;
 
         public PlanePN M;
 
-        public SJ(PlanePN startPlane, PlanePN endPlane)
+        public CollarBeamEndPlanes(PlanePN startPlane, PlanePN endPlane)
         {
             L = startPlane;
             M = endPlane;
