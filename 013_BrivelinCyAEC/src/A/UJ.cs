@@ -1502,7 +1502,7 @@ namespace A
                                             Vector3 vector4 = transform.MultPoint(new Vector3(vector2List[num4].x, vector2List[num4].y, rayXYZ2.Org.z));
                                             rayXYZ.Org = vector3;
                                             rayXYZ.Dir = vector4 - vector3;
-                                            (rayXYZ.Tag as TemplatePurlin).Tag = new FJ(garmeZoEdge, garmeZoEdge2);
+                                            (rayXYZ.Tag as TemplatePurlin).Tag = new BeamEndEdges(garmeZoEdge, garmeZoEdge2);
                                             ExtendPurlin(true, garmeZoEdge, rayXYZ);
                                             ExtendPurlin(false, garmeZoEdge2, rayXYZ);
                                             rayXYZArray3.Add(rayXYZ);
@@ -1560,7 +1560,7 @@ namespace A
                                             double num9 = length - num7;
                                             Vector3 vector8 = null;
                                             GarmeZoEdge garmeZoEdge3 = null;
-                                            FJ fj = templatePurlin.Tag as FJ;
+                                            BeamEndEdges fj = templatePurlin.Tag as BeamEndEdges;
                                             if (fj != null)
                                             {
                                                 // The purlin keeps the longer of its two parts on
@@ -1678,11 +1678,11 @@ namespace A
         private void PlaceEdgeSaws(GarmeZoEdge edge, NcBaseObjCollection nodes, PlanePN plane1, PlanePN plane2, double offset)
         {
             RayXYZ referenceRay = null;
-            FJ fj = null;
+            BeamEndEdges fj = null;
             foreach (object obj in nodes)
             {
                 NcNode ncNode = (NcNode)obj;
-                if (FJ.L(ncNode, out referenceRay, out fj))
+                if (BeamEndEdges.L(ncNode, out referenceRay, out fj))
                 {
                     Vector3 point;
                     if (edge == fj.mg)
@@ -1880,11 +1880,11 @@ namespace A
                             thickness = 0.0;
                         }
                         RayXYZ referenceRay = null;
-                        FJ fj = null;
+                        BeamEndEdges fj = null;
                         foreach (object obj in nodes)
                         {
                             NcNode ncNode = (NcNode)obj;
-                            if (!FJ.L(ncNode, out referenceRay, out fj))
+                            if (!BeamEndEdges.L(ncNode, out referenceRay, out fj))
                             {
                                 continue;
                             }
@@ -2098,7 +2098,7 @@ namespace A
                         {
                             RayXYZ rayXYZ6 = (RayXYZ)obj;
                             Vector3List vector3List = new Vector3List();
-                            FJ tag = null;
+                            BeamEndEdges tag = null;
 
                             foreach (object obj2 in surfaceEdges.Rays)
                             {
@@ -2119,12 +2119,12 @@ namespace A
                                 GarmeZoEdge garmeZoEdge = (vector3List[0].Tag as RayXYZ).Tag as GarmeZoEdge;
                                 if (new Poly2(garmeZoEdge.Info.ParentSurface).IsPointInside(new Vector2(rayXYZ6.Org), true, false))
                                 {
-                                    tag = new FJ(null, garmeZoEdge.Info.CrossReference);
+                                    tag = new BeamEndEdges(null, garmeZoEdge.Info.CrossReference);
                                     rayXYZ8 = new RayXYZ(rayXYZ6.Org, vector3List[0]);
                                 }
                                 else
                                 {
-                                    tag = new FJ(garmeZoEdge.Info.CrossReference, null);
+                                    tag = new BeamEndEdges(garmeZoEdge.Info.CrossReference, null);
                                     rayXYZ8 = new RayXYZ(vector3List[0], rayXYZ6.End);
                                 }
                                 if (rayXYZ8.Dir.Length > 0.29999999999999999)
@@ -2143,7 +2143,7 @@ namespace A
                                     RayXYZ rayXYZ10 = vector3List[1].Tag as RayXYZ;
                                     GarmeZoEdge garmeZoEdge = rayXYZ9.Tag as GarmeZoEdge;
                                     GarmeZoEdge garmeZoEdge2 = rayXYZ10.Tag as GarmeZoEdge;
-                                    tag = new FJ(garmeZoEdge.Info.CrossReference, garmeZoEdge2.Info.CrossReference);
+                                    tag = new BeamEndEdges(garmeZoEdge.Info.CrossReference, garmeZoEdge2.Info.CrossReference);
                                     rayXYZ6.CopyValuesFrom(rayXYZ8);
                                     rayXYZ6.Tag = tag;
                                     num6++;
@@ -2185,7 +2185,7 @@ namespace A
                                     foreach (object obj2 in ncBaseObjCollection)
                                     {
                                         NcNode ncNode6 = (NcNode)obj2;
-                                        FJ fj = (ncNode6.Tag as RayXYZ).Tag as FJ;
+                                        BeamEndEdges fj = (ncNode6.Tag as RayXYZ).Tag as BeamEndEdges;
                                         if (fj != null)
                                         {
                                             // A node whose two ends lie on the same edge is added
@@ -2528,7 +2528,7 @@ namespace A
                                     }
                                     rayXYZ3.Org.CopyValuesFrom(vector9);
                                     rayXYZ3.Dir.CopyValuesFrom(vector10 - vector9);
-                                    rayXYZ3.Tag = new FJ(garmeZoEdge, garmeZoEdge2);
+                                    rayXYZ3.Tag = new BeamEndEdges(garmeZoEdge, garmeZoEdge2);
                                     ncNode2.Tag = rayXYZ3;
                                     rayXYZ3.Org.Tag = ncNode2;
                                     ncBaseObjCollection.Add(ncNode2);
@@ -2544,7 +2544,7 @@ namespace A
                     foreach (object obj2 in ncBaseObjCollection)
                     {
                         NcNode ncNode3 = (NcNode)obj2;
-                        FJ fj = FJ.L(ncNode3);
+                        BeamEndEdges fj = BeamEndEdges.L(ncNode3);
                         if (fj != null)
                         {
                             if (garmeZoEdge3 == fj.mg || garmeZoEdge3 == fj.M)

@@ -440,7 +440,7 @@ namespace Brivelin.CyAEC.Elements.Roof
         /// Lays the rafters (RafterAxisField): lines up the slope, at most the rafter's maximum
         /// distance apart, evenly spread over each surface between its sides less the head
         /// distance (at least half a rafter), clipped to the surface; each axis carries the pair of
-        /// roof edges it ends at (A.FJ).
+        /// roof edges it ends at (A.BeamEndEdges).
         /// </summary>
         public void CalculateCreaseParts()
         {
@@ -494,7 +494,7 @@ namespace Brivelin.CyAEC.Elements.Roof
             for (int k = 0; k + 1 < ys.Count; k += 2)
             {
                 RayXYZ ray = new RayXYZ(true, matrix.MultPoint(x, ys[k], 0.0), matrix.MultPoint(x, ys[k + 1], 0.0));
-                ray.Tag = new A.FJ(edges[k], edges[k + 1]);
+                ray.Tag = new A.BeamEndEdges(edges[k], edges[k + 1]);
                 mRafterAxisField.Add(ray);
             }
         }

@@ -10,13 +10,13 @@ namespace A
     /// Kept as the Tag of a beam's axis (or of the purlin template on it), so the saw cuts at an
     /// edge find the beams that end there.
     /// </summary>
-    internal class FJ
+    internal class BeamEndEdges
     {
         public GarmeZoEdge mg;
 
         public GarmeZoEdge M;
 
-        public FJ(GarmeZoEdge startEdge, GarmeZoEdge endEdge)
+        public BeamEndEdges(GarmeZoEdge startEdge, GarmeZoEdge endEdge)
         {
             mg = startEdge;
             M = endEdge;
@@ -25,7 +25,7 @@ namespace A
         /// <summary>
         /// The axis of the beam node (its Tag) and the edge pair on it; false if either is missing.
         /// </summary>
-        public static bool L(NcNode node, out RayXYZ axis, out FJ edges)
+        public static bool L(NcNode node, out RayXYZ axis, out BeamEndEdges edges)
         {
             axis = node == null ? null : node.Tag as RayXYZ;
             edges = null;
@@ -33,18 +33,18 @@ namespace A
             {
                 return false;
             }
-            edges = axis.Tag as FJ;
+            edges = axis.Tag as BeamEndEdges;
             if (edges == null && axis.Tag is TemplatePurlin)
             {
-                edges = (axis.Tag as TemplatePurlin).Tag as FJ;
+                edges = (axis.Tag as TemplatePurlin).Tag as BeamEndEdges;
             }
             return edges != null;
         }
 
-        public static FJ L(NcNode node)
+        public static BeamEndEdges L(NcNode node)
         {
             RayXYZ axis;
-            FJ edges;
+            BeamEndEdges edges;
             L(node, out axis, out edges);
             return edges;
         }
