@@ -1824,7 +1824,7 @@ namespace A
 						NcNode node = ray.Tag as NcNode;
 						NcPage page = node.Tag as NcPage;
 						GarmeZoEdge edge = page.Tag as GarmeZoEdge;
-						XJ valley = new XJ(new Vector2(page.sizeY, this.roofElement.RoofProps.CladdingProps.ValleyFlushingThickness));
+						EdgeBeamSection valley = new EdgeBeamSection(new Vector2(page.sizeY, this.roofElement.RoofProps.CladdingProps.ValleyFlushingThickness));
 						PlanePN firstPlane = new PlanePN();
 						PlanePN secondPlane = new PlanePN();
 						if (valley.L(edge, ref valleyRay, ref firstPlane, ref secondPlane))

@@ -699,7 +699,7 @@ namespace A
 
         // Creates the rafter beam of a hip edge and places its end cut.
         // Along a dormer wing the beam is cut at the plane of the parent surface.
-        private NcNode CreateHipRafter(NcNode parentNode, GarmeZoEdge edge, XJ size)
+        private NcNode CreateHipRafter(NcNode parentNode, GarmeZoEdge edge, EdgeBeamSection size)
         {
             try
             {
@@ -779,7 +779,7 @@ namespace A
 
         // Creates the rafter beam of a valley edge, shifted along its local z axis so that its upper
         // corners reach the cut planes, and places its end cuts.
-        private NcNode CreateValleyRafter(NcNode parentNode, GarmeZoEdge edge, XJ size)
+        private NcNode CreateValleyRafter(NcNode parentNode, GarmeZoEdge edge, EdgeBeamSection size)
         {
             try
             {
@@ -1140,7 +1140,7 @@ namespace A
                         case 7:
                             if (info.IsActive)
                             {
-                                NcNode ncNode2 = CreateHipRafter(ncNode, garmeZoEdge, new XJ(sizeHipValleyRafter));
+                                NcNode ncNode2 = CreateHipRafter(ncNode, garmeZoEdge, new EdgeBeamSection(sizeHipValleyRafter));
                                 if (ncNode2 != null)
                                 {
                                     ncBaseObjCollection.Add(ncNode2);
@@ -1177,7 +1177,7 @@ namespace A
 
                                 if (garmeZoEdge2 != null)
                                 {
-                                    NcNode ncNode3 = CreateValleyRafter(ncNode, garmeZoEdge2, new XJ(sizeHipValleyRafter2));
+                                    NcNode ncNode3 = CreateValleyRafter(ncNode, garmeZoEdge2, new EdgeBeamSection(sizeHipValleyRafter2));
                                     if (ncNode3 != null)
                                     {
                                         ncBaseObjCollection.Add(ncNode3);

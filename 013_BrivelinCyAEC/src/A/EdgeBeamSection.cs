@@ -9,11 +9,11 @@ namespace A
     /// Cross section (lv: width, height) of a beam that runs along a roof edge (hip, valley,
     /// valley flashing), and the geometry for it.
     /// </summary>
-    internal class XJ
+    internal class EdgeBeamSection
     {
         public Vector2 lv;
 
-        public XJ(Vector2 size)
+        public EdgeBeamSection(Vector2 size)
         {
             lv = new Vector2(size);
         }
