@@ -140,7 +140,7 @@ namespace A
 				// Without both borders and their Stairs, nothing is built and null is returned.
 				if (base.CurveBorderLeft != null && base.CurveBorderRight != null && base.CurveBorderLeft.Stairs != null && base.CurveBorderRight.Stairs != null)
 				{
-					FR ir = new FR(this);
+					FlightPanel ir = new FlightPanel(this);
 					Brivelin.CyAEC.Elements.ConnectorList connectorList = null;
 					Brivelin.CySolid.Solid solid = new Brivelin.CySolid.Solid();
 					solid = ir.L(this.mProps.mMatFlightpanelID, out connectorList);

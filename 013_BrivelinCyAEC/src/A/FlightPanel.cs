@@ -12,11 +12,11 @@ namespace A
 	/// The flight panel of a solid flight: under each step a block of its outline, from the
 	/// step's top down by one rise and the panel thickness, all joined into one solid.
 	/// </summary>
-	internal class FR
+	internal class FlightPanel
 	{
 		private readonly StaircaseBase mFlight;
 
-		internal FR(StaircaseBase flight)
+		internal FlightPanel(StaircaseBase flight)
 		{
 			mFlight = flight;
 		}
