@@ -85,7 +85,7 @@ namespace A
             return true;
         }
 
-        public static bool L(MJ line, double offset, ref MJ result)
+        public static bool L(WalkingLineSegment line, double offset, ref WalkingLineSegment result)
         {
             Line2 moved = null;
             if (!L((Line2)line, offset, ref moved))
@@ -93,7 +93,7 @@ namespace A
                 return false;
             }
             bool usable = line.L;
-            result = new MJ(moved.p1, moved.p2);
+            result = new WalkingLineSegment(moved.p1, moved.p2);
             result.L = usable;
             return true;
         }

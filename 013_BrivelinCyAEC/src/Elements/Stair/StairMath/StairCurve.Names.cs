@@ -27,19 +27,19 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal bool L(int iStep, double dStart, double dStop, ref Vector2 T) { return GetPointEqualInterval(iStep, dStart, dStop, ref T); }
         internal void L(double dStart, double dMove, double dOrientY, ref Vector2 dpos, ref Vector2 dorient, ref int iRows) { jaMoved(dStart, dMove, dOrientY, ref dpos, ref dorient, ref iRows); }
         internal void CalcPointsAt(double dStart, double dMove, double dOrientY, bool bTop, ref Vector2 dpos, ref Vector2 dorient, ref int iRows) { jaMoved(dStart, dMove, dOrientY, bTop, ref dpos, ref dorient, ref iRows); }
-        internal bool L(int I, MJ SC1) { return dAskW(I, SC1); }
-        internal bool L(int iRows, double dRadius, MJ dw1, MJ dw2) { return dAskBogenRadius(iRows, dRadius, dw1, dw2); }
-        internal bool L(double dR, MJ dw1, MJ dw2) { return dAskWirkung(dR, dw1, dw2); }
-        internal bool aca(MJ dw1, MJ dw2) { return dAskWirkung(dw1, dw2); }
-        internal bool M(int iRows, MJ dw1, MJ dw2) { return dAskLWrechts(iRows, dw1, dw2); }
-        internal bool L(double dR, MJ a, out CurveBaseEle B) { return dAskE(dR, a, out B); }
-        internal bool M(double dR, MJ a, out CurveBaseEle B) { return dAskP(dR, a, out B); }
-        internal bool L(MJ dw1, MJ dw2, out CurveBaseEle B) { return dAskL(dw1, dw2, out B); }
-        internal bool P(ArcStairCurve wr1, ArcStairCurve wr2, out MJ dl1) { return dAskLW(wr1, wr2, out dl1); }
+        internal bool L(int I, WalkingLineSegment SC1) { return dAskW(I, SC1); }
+        internal bool L(int iRows, double dRadius, WalkingLineSegment dw1, WalkingLineSegment dw2) { return dAskBogenRadius(iRows, dRadius, dw1, dw2); }
+        internal bool L(double dR, WalkingLineSegment dw1, WalkingLineSegment dw2) { return dAskWirkung(dR, dw1, dw2); }
+        internal bool aca(WalkingLineSegment dw1, WalkingLineSegment dw2) { return dAskWirkung(dw1, dw2); }
+        internal bool M(int iRows, WalkingLineSegment dw1, WalkingLineSegment dw2) { return dAskLWrechts(iRows, dw1, dw2); }
+        internal bool L(double dR, WalkingLineSegment a, out CurveBaseEle B) { return dAskE(dR, a, out B); }
+        internal bool M(double dR, WalkingLineSegment a, out CurveBaseEle B) { return dAskP(dR, a, out B); }
+        internal bool L(WalkingLineSegment dw1, WalkingLineSegment dw2, out CurveBaseEle B) { return dAskL(dw1, dw2, out B); }
+        internal bool P(ArcStairCurve wr1, ArcStairCurve wr2, out WalkingLineSegment dl1) { return dAskLW(wr1, wr2, out dl1); }
         internal bool L(int iRows, double dHalb, ArcStairCurve pBo) { return SetBowCurve(iRows, dHalb, pBo); }
         internal bool L(double dRadius, ArcStairCurve pArc) { return snackelt(dRadius, pArc); }
-        internal static double T(double dR, MJ SC1, MJ SC2) { return GetRadius(dR, dGetAngle(SC1, SC2)); }
-        internal static bool L(PJ MDLList) { return ckMDL(MDLList); }
+        internal static double T(double dR, WalkingLineSegment SC1, WalkingLineSegment SC2) { return GetRadius(dR, dGetAngle(SC1, SC2)); }
+        internal static bool L(WalkingLineSegmentList MDLList) { return ckMDL(MDLList); }
         internal static Vector2 L(Line2 line1, Line2 line2, double parallel) { return IntersectLine(line1, line2, parallel); }
         internal static Vector2 IntersectWithLine(Line2 line1, Line2 line2, double parallel) { return IntersectLine(line1, line2, parallel); }
     }

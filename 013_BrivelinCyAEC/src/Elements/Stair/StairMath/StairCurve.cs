@@ -375,7 +375,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         //-------------------- Hilfsmethoden 
 
         // Winkel zwischen 2 Strecken
-        internal static double dGetAngle(MJ SC1, MJ SC2) {
+        internal static double dGetAngle(WalkingLineSegment SC1, WalkingLineSegment SC2) {
             double dPI2 = Math.PI * 2;
             double dDelX = SC1.XL - SC1.OL;
             double dDelY = SC1.IL - SC1.NL;
@@ -445,7 +445,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         // an MJKurve den bogen setzen (Radius, Winkel)
-        internal bool dAskE(double dRadius, double dA, ref MJ SC1) {
+        internal bool dAskE(double dRadius, double dA, ref WalkingLineSegment SC1) {
             if (Util.Abs(dRadius) < 1e-8) {
                 return false;
             }
@@ -491,7 +491,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         /// Mirror of dAskE: moves the end of SC1 back toward its start by the tangent length. If
         /// that overshoots, the start is moved as well.
         /// </summary>
-        internal bool dAskEP(double dRadius, double dA, ref MJ SC1) {
+        internal bool dAskEP(double dRadius, double dA, ref WalkingLineSegment SC1) {
             if (Util.Abs(dRadius) < 1e-8) {
                 return false;
             }
@@ -531,7 +531,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         // an curve eine Gerade setzen
-        internal bool dAskW(int I, MJ SC1) {
+        internal bool dAskW(int I, WalkingLineSegment SC1) {
             try {
                 if (!SC1.L) { return false; }
                 if (I == elements.Count) {
@@ -549,7 +549,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         // an curve einen Bogen zum Endpunkt setzen
-        internal bool dAskLinie(int iRows, double dEndeX, double dEndeY, MJ T) {
+        internal bool dAskLinie(int iRows, double dEndeX, double dEndeY, WalkingLineSegment T) {
             try {
                 double dDelX = dEndeX - T.OL;
                 double dDelY = dEndeY - T.NL;
@@ -565,7 +565,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 if (dRadius > dLen) {
                     return false;
                 }
-                MJ SC1 = new MJ();
+                WalkingLineSegment SC1 = new WalkingLineSegment();
                 SC1.XL = T.OL;
                 SC1.IL = T.NL;
                 SC1.OL = T.OL - dDelY;
@@ -577,7 +577,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 if (dLen < 1e-8) {
                     return false;
                 }
-                MJ SC2 = new MJ();
+                WalkingLineSegment SC2 = new WalkingLineSegment();
                 SC2.OL = T.XL;
                 SC2.NL = T.IL;
                 SC2.XL = T.XL + dDelY;
@@ -590,7 +590,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         // Bogen setzen (Radius, Winkel)
-        internal bool dAskBogen(int iRows, MJ dwl1, double dRadius, double dA) {
+        internal bool dAskBogen(int iRows, WalkingLineSegment dwl1, double dRadius, double dA) {
             try {
                 if (iRows == elements.Count) {
                     int add = elements.Add(new ArcStairCurve());
@@ -608,17 +608,17 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         // Tangente an 2 Boegen
-        internal bool dAskLW(ArcStairCurve wr1, ArcStairCurve wr2, out MJ dl1) {
-            dl1 = new MJ();
+        internal bool dAskLW(ArcStairCurve wr1, ArcStairCurve wr2, out WalkingLineSegment dl1) {
+            dl1 = new WalkingLineSegment();
 
             Vector2 wr1e = new Vector2(wr1.Center);
             Vector2 wr2a = new Vector2(wr2.Center);
             Vector2 pm = new Vector2();
 
-            MJ dl1a = new MJ();
-            MJ dl1e = new MJ();
-            MJ dl1m = new MJ();
-            MJ dl1m1 = new MJ();
+            WalkingLineSegment dl1a = new WalkingLineSegment();
+            WalkingLineSegment dl1e = new WalkingLineSegment();
+            WalkingLineSegment dl1m = new WalkingLineSegment();
+            WalkingLineSegment dl1m1 = new WalkingLineSegment();
 
             double drwr1 = Util.Abs(wr1.mRadius);
             double drwr2 = Util.Abs(wr2.mRadius);
@@ -716,7 +716,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             return false;
         }
 
-        internal bool dAskE(double dR, MJ a, out CurveBaseEle B) {
+        internal bool dAskE(double dR, WalkingLineSegment a, out CurveBaseEle B) {
             B = new ArcStairCurve();
             if (a.YL() < 1e-8) {
                 return false;
@@ -729,8 +729,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             // in degrees) and |width| long. If that gives a straight pass, the line is turned a
             // further 90 degrees.
             double dW = A.IR.L(dDely, dDelx) * 180.0 / Math.PI - 180.0 + 2 * dR;
-            MJ di1 = new MJ();
-            MJ filar = new MJ(a);
+            WalkingLineSegment di1 = new WalkingLineSegment();
+            WalkingLineSegment filar = new WalkingLineSegment(a);
             if (filar.YL() < 1e-8) {
                 return false;
             }
@@ -767,7 +767,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             return false;
         }
 
-        internal bool dAskP(double dR, MJ a, out CurveBaseEle B) {
+        internal bool dAskP(double dR, WalkingLineSegment a, out CurveBaseEle B) {
             B = new ArcStairCurve();
             if (a.YL() < 1e-8) {
                 return false;
@@ -777,8 +777,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             double dDely;
             a.YL(out dDelx, out dDely);
             double dW = A.IR.L(dDely, dDelx) * 180.0 / Math.PI + 2 * dR;
-            MJ filar = new MJ(a);
-            MJ di1 = new MJ();
+            WalkingLineSegment filar = new WalkingLineSegment(a);
+            WalkingLineSegment di1 = new WalkingLineSegment();
             di1.OL = filar.XL;
             di1.NL = filar.IL;
 
@@ -815,10 +815,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             return false;
         }
 
-        internal bool dAskL(MJ dw1, MJ dw2, out CurveBaseEle B) {
+        internal bool dAskL(WalkingLineSegment dw1, WalkingLineSegment dw2, out CurveBaseEle B) {
             B = new ArcStairCurve();
-            MJ a = new MJ(dw1);
-            MJ b = new MJ(dw2);
+            WalkingLineSegment a = new WalkingLineSegment(dw1);
+            WalkingLineSegment b = new WalkingLineSegment(dw2);
             double dA = dGetAngle(a, b);       // Winkel
             double dR = GetRadius(dA);         // Radius
             if (dAskEP(dR, dA, ref a)) {
@@ -830,7 +830,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         // hier wird ein Bogen eingesetzt
-        internal bool dAskLWrechts(int iRows, MJ dw1, MJ dw2) {
+        internal bool dAskLWrechts(int iRows, WalkingLineSegment dw1, WalkingLineSegment dw2) {
             double dA = dGetAngle(dw1, dw2);       // Winkel
             double dR = this.GetRadius(dA);        // Radius
             if (dR > 0) {
@@ -841,7 +841,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         // hier wird ein Bogen mit vorgegebenem Radius eingesetzt
-        internal bool dAskBogenRadius(int iRows, double dRadius, MJ dw1, MJ dw2) {
+        internal bool dAskBogenRadius(int iRows, double dRadius, WalkingLineSegment dw1, WalkingLineSegment dw2) {
             double dA = dGetAngle(dw1, dw2);       // Winkel
             if (dRadius > 1e-8) {
                 bool bNix = dAskBogen(iRows, dw1, dRadius, dA);
@@ -856,7 +856,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             if (Util.Abs(dRadius) < 1e-8) {
                 return false;
             }
-            MJ SCN = new MJ();
+            WalkingLineSegment SCN = new WalkingLineSegment();
 
             double dble = 2.0 * Math.PI;
             if (Util.Abs(pArc.mRadius) < 1e-8) {
@@ -904,7 +904,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 if (Util.Abs(dHalb) < 1e-8) {
                     return false;
                 }
-                MJ SCN = new MJ();
+                WalkingLineSegment SCN = new WalkingLineSegment();
 
                 if (Util.Abs(pBo.mRadius) < 1e-8) {
                     return false;
@@ -925,7 +925,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         /// Extends both lines to their intersection, then trims them back by the tangent length of
         /// the fillet arc between them. Returns false when they are parallel or a trim fails.
         /// </summary>
-        internal bool dAskWirkung(MJ dw1, MJ dw2) {
+        internal bool dAskWirkung(WalkingLineSegment dw1, WalkingLineSegment dw2) {
             if (dw1.YL() < 1e-8) {
                 return false;
             }
@@ -952,7 +952,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             return false;
         }
 
-        internal bool dAskWirkung(double dR, MJ dw1, MJ dw2) {
+        internal bool dAskWirkung(double dR, WalkingLineSegment dw1, WalkingLineSegment dw2) {
             if (dw1.YL() < 1e-8) {
                 return false;
             }
@@ -979,7 +979,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         // Pruefung der Linienliste auf zu kurze oder sich schneidende Linien
-        internal static bool ckMDL(PJ MDLList) {
+        internal static bool ckMDL(WalkingLineSegmentList MDLList) {
             int n = MDLList.Count;
             for (int i = 0; i < n; i++) {
                 if (MDLList[i].YL() < 1e-8) {
@@ -990,7 +990,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                         if (MDLList[j].YL() < 1e-8) {
                             return true;
                         }
-                        if (MJ.YL(MDLList[i], MDLList[j])) {
+                        if (WalkingLineSegment.YL(MDLList[i], MDLList[j])) {
                             return true;
                         }
                     }
@@ -1266,7 +1266,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         // Pruefung, ob zwei Linien nicht parallel sind
-        private static bool AreNotParallel(MJ line1, MJ line2, double dTol) {
+        private static bool AreNotParallel(WalkingLineSegment line1, WalkingLineSegment line2, double dTol) {
             Vector2 dir1 = line1.p2 - line1.p1;
             Vector2 dir2 = line2.p2 - line2.p1;
             double dLen = dir1.Normalize();
@@ -1292,11 +1292,11 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                     // above 1e29.
                     points[i].x = points[i].y = 1e99;
                 }
-                MJ[] stepLines = new MJ[iSteps + 2];
-                MJ[] offsetLines = new MJ[iSteps + 2];
+                WalkingLineSegment[] stepLines = new WalkingLineSegment[iSteps + 2];
+                WalkingLineSegment[] offsetLines = new WalkingLineSegment[iSteps + 2];
                 for (i = 0; i < stepLines.Length; i++) {
-                    stepLines[i] = new MJ();
-                    offsetLines[i] = new MJ();
+                    stepLines[i] = new WalkingLineSegment();
+                    offsetLines[i] = new WalkingLineSegment();
                 }
                 double[] heights = new double[iSteps + 2];
                 double dStart = 0.0;
@@ -1505,7 +1505,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         // Radius auf knapp die halbe Linienlaenge begrenzen
-        internal static double LimitRadius(double dRadius, MJ line1, MJ line2) {
+        internal static double LimitRadius(double dRadius, WalkingLineSegment line1, WalkingLineSegment line2) {
             // 0.49 rather than 0.5 leaves a small straight part, so two fillets on one line never
             // meet.
             double dLen1 = line1.Length * 0.49;
@@ -1518,7 +1518,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         // Radius des Bogens, der beide Linien an ihren Enden tangiert
-        internal static double GetTangentRadius(MJ line1, MJ line2) {
+        internal static double GetTangentRadius(WalkingLineSegment line1, WalkingLineSegment line2) {
             if (line1.YL() < 1e-8) {
                 return 0.0;
             }
@@ -1530,8 +1530,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             double dDelX = 0.0;
             double dDelY = 0.0;
             double dRadius = 0.0;
-            MJ normal1 = new MJ();
-            MJ normal2 = new MJ();
+            WalkingLineSegment normal1 = new WalkingLineSegment();
+            WalkingLineSegment normal2 = new WalkingLineSegment();
             normal1.OL = line1.XL;
             normal1.NL = line1.IL;
             dx = (line1.XL - line1.OL) / line1.Length;

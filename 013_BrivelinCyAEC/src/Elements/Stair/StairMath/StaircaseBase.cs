@@ -1321,10 +1321,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			{
 				return false;
 			}
-			A.PJ segments = new A.PJ();
+			A.WalkingLineSegmentList segments = new A.WalkingLineSegmentList();
 			for (int i = 1; i < vector2List.Count; i++)
 			{
-				A.MJ segment = new A.MJ(vector2List[i - 1], vector2List[i]);
+				A.WalkingLineSegment segment = new A.WalkingLineSegment(vector2List[i - 1], vector2List[i]);
 				segments.L(segment);
 			}
 			if (curve.L(segments.Count))
@@ -1369,10 +1369,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				{
 					return null;
 				}
-				A.PJ segments = new A.PJ();
+				A.WalkingLineSegmentList segments = new A.WalkingLineSegmentList();
 				for (int i = 1; i < vector2List.Count; i++)
 				{
-					A.MJ segment = new A.MJ(vector2List[i - 1], vector2List[i]);
+					A.WalkingLineSegment segment = new A.WalkingLineSegment(vector2List[i - 1], vector2List[i]);
 					segments.L(segment);
 				}
 				if (StairCurve.L(segments))
@@ -1449,10 +1449,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				{
 					return false;
 				}
-				A.PJ segments = new A.PJ();
+				A.WalkingLineSegmentList segments = new A.WalkingLineSegmentList();
 				for (int i = 1; i < vector2List.Count; i++)
 				{
-					A.MJ segment = new A.MJ(vector2List[i - 1], vector2List[i]);
+					A.WalkingLineSegment segment = new A.WalkingLineSegment(vector2List[i - 1], vector2List[i]);
 					segments.L(segment);
 				}
 				if (segments.Count <= 0)
@@ -1485,10 +1485,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					return false;
 				}
 				curveBaseEleCollection.Add(element);
-				A.PJ joints = new A.PJ();
+				A.WalkingLineSegmentList joints = new A.WalkingLineSegmentList();
 				for (int k = 1; k < curveBaseEleCollection.Count; k++)
 				{
-					A.MJ joint = null;
+					A.WalkingLineSegment joint = null;
 					A.ArcStairCurve previous = curveBaseEleCollection[k - 1] as A.ArcStairCurve;
 					A.ArcStairCurve next = curveBaseEleCollection[k] as A.ArcStairCurve;
 					if (curve.P(previous, next, out joint))
@@ -1518,15 +1518,15 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						}
 						else
 						{
-							A.MJ first = new A.MJ(segments[l]);
-							A.MJ second = new A.MJ(segments[l + 1]);
+							A.WalkingLineSegment first = new A.WalkingLineSegment(segments[l]);
+							A.WalkingLineSegment second = new A.WalkingLineSegment(segments[l + 1]);
 							if (joints[l].L)
 							{
-								first = new A.MJ(joints[l]);
+								first = new A.WalkingLineSegment(joints[l]);
 							}
 							if (joints[l + 1].L)
 							{
-								second = new A.MJ(joints[l + 1]);
+								second = new A.WalkingLineSegment(joints[l + 1]);
 							}
 							if (curve.aca(first, second) && curve.M(index, first, second))
 							{

@@ -6,7 +6,7 @@ namespace A
     /// <summary>
     /// The straight pieces of a stair's walking line, in order.
     /// </summary>
-    internal class PJ
+    internal class WalkingLineSegmentList
     {
         private readonly ArrayList items = new ArrayList();
 
@@ -15,15 +15,15 @@ namespace A
             get { return items.Count; }
         }
 
-        public MJ this[int index]
+        public WalkingLineSegment this[int index]
         {
-            get { return (MJ)items[index]; }
+            get { return (WalkingLineSegment)items[index]; }
         }
 
         /// <summary>
         /// Appends a line; returns its index.
         /// </summary>
-        public int L(MJ line)
+        public int L(WalkingLineSegment line)
         {
             return items.Add(line);
         }

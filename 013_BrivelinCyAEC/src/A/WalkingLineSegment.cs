@@ -9,22 +9,22 @@ namespace A
     /// A straight piece of a stair's walking line: a 2D line with a flag telling whether it is
     /// still usable (a fillet can eat a short line up, which clears the flag).
     /// </summary>
-    internal class MJ : Line2
+    internal class WalkingLineSegment : Line2
     {
         /// <summary>
         /// True while the line is usable; a new line is.
         /// </summary>
         public bool L = true;
 
-        public MJ() : base(0, 0, 0, 0)
+        public WalkingLineSegment() : base(0, 0, 0, 0)
         {
         }
 
-        public MJ(Vector2 start, Vector2 end) : base(start, end)
+        public WalkingLineSegment(Vector2 start, Vector2 end) : base(start, end)
         {
         }
 
-        public MJ(MJ source) : base(source)
+        public WalkingLineSegment(WalkingLineSegment source) : base(source)
         {
             L = source.L;
         }
@@ -80,7 +80,7 @@ namespace A
         /// True if the two lines cross inside both of them. Lines that only touch at their ends
         /// (as neighbours on a walking line do) and parallel lines do not count.
         /// </summary>
-        public static bool YL(MJ a, MJ b)
+        public static bool YL(WalkingLineSegment a, WalkingLineSegment b)
         {
             double ax = a.XL - a.OL, ay = a.IL - a.NL;
             double bx = b.XL - b.OL, by = b.IL - b.NL;
