@@ -800,7 +800,7 @@ namespace Brivelin.CyAEC.Elements
         {
             if (ComputeRoof())
             {
-                A.UJ rcb = new A.UJ(this);
+                A.RoofTimberBuilder rcb = new A.RoofTimberBuilder(this);
                 var tree = rcb.L();
                 // A tree is returned only when it produces solids; otherwise the result is null.
                 if ( tree != null )

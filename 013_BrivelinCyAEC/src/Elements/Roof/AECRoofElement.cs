@@ -439,7 +439,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 
             if (this.ComputeRoof())
             {
-                var Ncroof = new A.UJ(this);
+                var Ncroof = new A.RoofTimberBuilder(this);
                 NcTree nctree = Ncroof.L();
 
                 if (nctree != null)
@@ -481,7 +481,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 
                 if (this.ComputeRoof())
                 {                    
-                    var Ncroof = new A.UJ(this);
+                    var Ncroof = new A.RoofTimberBuilder(this);
                     NcTree nctree = Ncroof.L();
 
                     if (nctree != null)
@@ -2315,7 +2315,7 @@ namespace Brivelin.CyAEC.Elements.Roof
                 {
                     if (!this.mIsPreviewObject || this.RoofProps.ShowRoofStructure)
                     {
-                        A.UJ roofStructCreator = new A.UJ(this);
+                        A.RoofTimberBuilder roofStructCreator = new A.RoofTimberBuilder(this);
 
                         bool ok = roofStructCreator.L(solids);
                     }

@@ -19,12 +19,12 @@ namespace A
 {
     // Builds the NcTree of the roof timber: purlins, hip and valley rafters, valley boards,
     // rafters, roof window frames and collar beams.
-    internal class UJ
+    internal class RoofTimberBuilder
     {
         // The roof element the tree is built for.
         private AECRoofElement mRoofElement;
 
-        public UJ(AECRoofElement roofElement)
+        public RoofTimberBuilder(AECRoofElement roofElement)
         {
             mRoofElement = roofElement;
         }
