@@ -138,7 +138,7 @@ namespace A
             Line2 line21 = new Line2(start, end);
             if (line2.IntersectLine(line21, point) != Line2.IntersectLineResult.None)
             {
-                if (IR.L(point, line2.p1, line2.p2, tolerance))
+                if (StairGeometry.L(point, line2.p1, line2.p2, tolerance))
                 {
                     double num = point.x - ht;
                     double num1 = point.y - hu;
@@ -153,7 +153,7 @@ namespace A
         {
             Line2 line2 = new Line2(ht, hu, ht + Util.Cos(hv) * mLength, hu + Util.Sin(hv) * mLength);
             // A point off the line by more than the tolerance (plus 1e-8) is rejected.
-            if (IR.L(new Vector2(x, y), line2, tolerance + 1E-08))
+            if (StairGeometry.L(new Vector2(x, y), line2, tolerance + 1E-08))
             {
                 double num = x - ht;
                 double num1 = y - hu;

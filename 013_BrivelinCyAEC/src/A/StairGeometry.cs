@@ -9,7 +9,7 @@ namespace A
     /// Plane geometry helpers of the stair math: point lists cleaned of repeated points, angles,
     /// parallel lines, points on segments.
     /// </summary>
-    internal static class IR
+    internal static class StairGeometry
     {
         /// <summary>
         /// The points without those within distance of their predecessor, and without middle
