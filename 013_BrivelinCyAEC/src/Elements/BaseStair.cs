@@ -1198,7 +1198,7 @@ namespace Brivelin.CyAEC.Elements
 				switch (props.StairType)
 				{
 					case eStairType.WoodenStaircase:
-						staircaseModel = new A.TJ(props);
+						staircaseModel = new A.WoodenFlight(props);
 						break;
 					case eStairType.SolidStaircase:
 					// Unknown stair types fall back to the solid small-landing model.

@@ -34,7 +34,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			// Solid stairs keep a minimum distance between the last step and a landing, which
 			// depends on rise, going and slab thickness.
-			return A.SR.CalculateSlopeOffset(onStart,stepHeight,going,thickness);
+			return A.SolidFlight.CalculateSlopeOffset(onStart,stepHeight,going,thickness);
 		}
 		/// <summary>
 		/// Berechnung der Feststoffgeometrie der L-Treppe.
@@ -113,7 +113,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							A.LinearStairCurve f							= run.mNextElement as A.LinearStairCurve;
 							if (f != null)
 							{
-								A.SR st			= f.Tag as A.SR;
+								A.SolidFlight st			= f.Tag as A.SolidFlight;
 								// finale Podestkante ist noch am Ende zu beschneiden
 								if (st != null && st.mFlightPanel != null)
 								{
@@ -144,7 +144,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							A.LinearStairCurve p							= run.mPrevElement as A.LinearStairCurve;
 							if (p != null)
 							{
-								A.SR st				= p.Tag as A.SR;
+								A.SolidFlight st				= p.Tag as A.SolidFlight;
 								// finale Podestkante ist noch am Ende zu beschneiden
 								if (st != null && st.mFlightPanel != null)
 								{
@@ -194,13 +194,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				if (holeFirst != null)
 				{
 					// links anhaengen.
-					(this.Flights[0] as A.SR).mFlightPanel.Difference(holeFirst);
+					(this.Flights[0] as A.SolidFlight).mFlightPanel.Difference(holeFirst);
 				}
 
 				if (holeLast != null)
 				{
 					// rechts anhaengen.
-					(this.Flights[this.Flights.Length - 1] as A.SR).mFlightPanel.Difference(holeLast);
+					(this.Flights[this.Flights.Length - 1] as A.SolidFlight).mFlightPanel.Difference(holeLast);
 				}
 			}
 			catch (Exception ex)

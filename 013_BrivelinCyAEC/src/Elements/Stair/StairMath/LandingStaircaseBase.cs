@@ -498,14 +498,14 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 								case eStairType.WoodenStaircase:
 								case eStairType.WoodenLanding:
 								{
-									StaircaseBase newStl			= new A.TJ(pp);
+									StaircaseBase newStl			= new A.WoodenFlight(pp);
 									newStl.jn				= true;
 									search.mTag						= newStl;
 									break;
 								}
 								default:
 								{
-									StaircaseBase newStl			= new A.SR(pp);
+									StaircaseBase newStl			= new A.SolidFlight(pp);
 									newStl.jn				= true;
 									search.mTag						= newStl;
 									break;
@@ -997,7 +997,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						    A.LinearStairCurve f2				= run.mNextElement as A.LinearStairCurve;
 						    if (f2 != null)
 						    {
-							    A.SR ss		= f2.Tag as A.SR;
+							    A.SolidFlight ss		= f2.Tag as A.SolidFlight;
 
 							    if (ss != null && ss.mFlightPanel != null)
 							    {

@@ -2042,7 +2042,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				// the solid covers the top landing.
 				if (curve.Elements.IndexOf(element) == curve.Elements.Count - 1 && jm == A.VR.M)
 				{
-					double lastGoing = A.SR.CalculateSlopeOffset(true, mProps.StepHeight, mProps.Going, mProps.FlightpanelThickness);
+					double lastGoing = A.SolidFlight.CalculateSlopeOffset(true, mProps.StepHeight, mProps.Going, mProps.FlightpanelThickness);
 					extension = mProps.Going;
 					skipLast = 0;
 					if (curve.Stairs.Count > 1)

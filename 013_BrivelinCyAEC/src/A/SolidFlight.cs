@@ -15,11 +15,11 @@ using Brivelin.PrilaZo;
 
 namespace A
 {
-	class SR : Brivelin.CyAEC.Elements.Stair.StairMath.StaircaseBase
+	class SolidFlight : Brivelin.CyAEC.Elements.Stair.StairMath.StaircaseBase
 	{
 		#region Public Constructors
 
-		public SR(Brivelin.CyAEC.Elements.Stair.BaseStairProperties properties) : base(properties)
+		public SolidFlight(Brivelin.CyAEC.Elements.Stair.BaseStairProperties properties) : base(properties)
 		{
 			this.jm = A.VR.M;
 		}

@@ -19,7 +19,7 @@ using ResourceHelper = Brivelin.CyAEC.ResourceHelper;
 
 namespace A
 {
-   internal class TJ: StaircaseBase {
+   internal class WoodenFlight: StaircaseBase {
 
       public const double AngleTolerance = 1e-06;
       public const double IntersectionTolerance = 1e-12;
@@ -28,7 +28,7 @@ namespace A
       private StairCurve m_stepCurveLeft;
       private StairCurve m_stepCurveRight;
 
-      public TJ(Brivelin.CyAEC.Elements.Stair.BaseStairProperties prop): base(prop) { 
+      public WoodenFlight(Brivelin.CyAEC.Elements.Stair.BaseStairProperties prop): base(prop) { 
       }
 
       #region Funktionen
