@@ -1982,7 +1982,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// Side polygons of the stair along one border, one per curve element. Each step's involute
 		/// points are reset first and collected again.
 		/// </summary>
-		internal Poly3List M(bool withSplinePoints, A.ER mode, Vector2List spline, StairCurve curve)
+		internal Poly3List M(bool withSplinePoints, A.StringerSideMode mode, Vector2List spline, StairCurve curve)
 		{
 			spline = ExtendEnds(spline);
 			foreach (StepPoint stepPoint in curve.Stairs)
@@ -2030,7 +2030,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// involute run closed down or up to the cover level. It returns null when the element
 		/// cannot be placed or the polygon has fewer than three points.
 		/// </summary>
-		internal Poly3 M(bool withSplinePoints, A.ER mode, Vector2List spline, StairCurve curve, CurveBaseEle element)
+		internal Poly3 M(bool withSplinePoints, A.StringerSideMode mode, Vector2List spline, StairCurve curve, CurveBaseEle element)
 		{
 			try
 			{
@@ -2250,7 +2250,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					}
 				}
 				lastIndex = poly.Points.Count - 1;
-				if (mode == A.ER.E)
+				if (mode == A.StringerSideMode.E)
 				{
 					poly.RemoveDuplicates();
 					if (poly.Points.Count < 3)
@@ -2259,7 +2259,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					}
 					return poly;
 				}
-				if (mode == A.ER.M)
+				if (mode == A.StringerSideMode.M)
 				{
 					Poly3 result = new Poly3();
 					Poly3 involutePoly = new Poly3();
@@ -2453,8 +2453,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				double splineOffset = offset;
 				Vector2List splineLeft = CurveBorderLeft.CreateSpline(splineOffset, top: false);
 				Vector2List splineRight = CurveBorderRight.CreateSpline(splineOffset, top: false);
-				Poly3List sidesLeft = M(false, A.ER.M, splineLeft, CurveBorderLeft);
-				Poly3List sidesRight = M(false, A.ER.M, splineRight, CurveBorderRight);
+				Poly3List sidesLeft = M(false, A.StringerSideMode.M, splineLeft, CurveBorderLeft);
+				Poly3List sidesRight = M(false, A.StringerSideMode.M, splineRight, CurveBorderRight);
 				faces.Add(CreateStartFace(sidesLeft, sidesRight, aboveStair, addHeight));
 				faces.Add(CreateEndFace(sidesLeft, sidesRight, aboveStair, addHeight));
 				foreach (Poly3 poly in sidesLeft)

@@ -4,7 +4,7 @@ namespace A
 	/// What a side polygon of a curved stringer is built as: the involute outline alone (E) or the
 	/// outline joined with its profile (M).
 	/// </summary>
-	internal enum ER
+	internal enum StringerSideMode
 	{
 		E,
 		M
