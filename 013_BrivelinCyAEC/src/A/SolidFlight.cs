@@ -21,7 +21,7 @@ namespace A
 
 		public SolidFlight(Brivelin.CyAEC.Elements.Stair.BaseStairProperties properties) : base(properties)
 		{
-			this.jm = A.VR.M;
+			this.jm = A.CurveEndKind.M;
 		}
 
 		#endregion

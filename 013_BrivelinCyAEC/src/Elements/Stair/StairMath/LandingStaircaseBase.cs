@@ -356,7 +356,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						// The landing sits at the height of all steps counted so far, including
 						// the first step of each flight.
 						nextLand.mLevelZ		= this.mHeightStair * cntSteps;
-						sc.jm			= A.VR.M;
+						sc.jm			= A.CurveEndKind.M;
 					}
 					else
 					{

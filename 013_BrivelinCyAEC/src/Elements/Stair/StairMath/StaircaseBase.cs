@@ -90,7 +90,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 
 		internal A.WinderDistributor jl;
 
-		internal A.VR jm;
+		internal A.CurveEndKind jm;
 
 		internal bool jn;
 
@@ -2040,7 +2040,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				int skipLast = 1;
 				// On the last element in mode M the last step is extended by the last going, so
 				// the solid covers the top landing.
-				if (curve.Elements.IndexOf(element) == curve.Elements.Count - 1 && jm == A.VR.M)
+				if (curve.Elements.IndexOf(element) == curve.Elements.Count - 1 && jm == A.CurveEndKind.M)
 				{
 					double lastGoing = A.SolidFlight.CalculateSlopeOffset(true, mProps.StepHeight, mProps.Going, mProps.FlightpanelThickness);
 					extension = mProps.Going;

@@ -3,7 +3,7 @@ namespace A
 	/// <summary>
 	/// The kind of a staircase's curve end: the spiral kind (M) builds its last element up to the end.
 	/// </summary>
-	internal enum VR
+	internal enum CurveEndKind
 	{
 		E,
 		M
