@@ -21,7 +21,7 @@ namespace A
 
 		public SolidFlight(Brivelin.CyAEC.Elements.Stair.BaseStairProperties properties) : base(properties)
 		{
-			this.jm = A.CurveEndKind.M;
+			this.mCurveEndKind = A.CurveEndKind.M;
 		}
 
 		#endregion
@@ -132,7 +132,7 @@ namespace A
 		{
 			try
 			{
-				if (!this.jn)
+				if (!this.mIsLandingFlight)
 				{
 					this.mProps.GetMaterialsIDs();
 				}

@@ -93,7 +93,7 @@ namespace A
             #region Handlaufebne festlegen
             StairCurve linksHandlaufkurve = this.CreateHandrailCurve(0, 0.1, this.CurveBorderLeft);
             StairCurve rechtsHandlaufkurve = this.CreateHandrailCurve(0, 0.1, this.CurveBorderRight);
-            bool hlEbene = this.jl.ProjectSteps(true, linksHandlaufkurve, rechtsHandlaufkurve);
+            bool hlEbene = this.mWinderDistributor.ProjectSteps(true, linksHandlaufkurve, rechtsHandlaufkurve);
             #endregion
 
             if (lbHandlaufIstLinks) {
@@ -319,7 +319,7 @@ namespace A
       public override SolidCollList CreateSolids() {
          try {
             // Property preparation runs only when the flag is false.
-            if (!jn) {
+            if (!mIsLandingFlight) {
                mProps.GetMaterialsIDs();
             }
             SolidCollList sl = new SolidCollList();

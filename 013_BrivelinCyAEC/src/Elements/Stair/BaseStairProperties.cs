@@ -691,7 +691,7 @@ namespace Brivelin.CyAEC.Elements.Stair
 
         /// <summary>
         /// Before the flights are built: the material ids are cached once here, as the flights
-        /// (derived, jn) do not look them up themselves.
+        /// (derived, mIsLandingFlight) do not look them up themselves.
         /// </summary>
         internal void CheckValues()
         {

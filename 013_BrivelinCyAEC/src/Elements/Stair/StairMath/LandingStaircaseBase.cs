@@ -356,7 +356,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						// The landing sits at the height of all steps counted so far, including
 						// the first step of each flight.
 						nextLand.mLevelZ		= this.mHeightStair * cntSteps;
-						sc.jm			= A.CurveEndKind.M;
+						sc.mCurveEndKind			= A.CurveEndKind.M;
 					}
 					else
 					{
@@ -499,14 +499,14 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 								case eStairType.WoodenLanding:
 								{
 									StaircaseBase newStl			= new A.WoodenFlight(pp);
-									newStl.jn				= true;
+									newStl.mIsLandingFlight				= true;
 									search.mTag						= newStl;
 									break;
 								}
 								default:
 								{
 									StaircaseBase newStl			= new A.SolidFlight(pp);
-									newStl.jn				= true;
+									newStl.mIsLandingFlight				= true;
 									search.mTag						= newStl;
 									break;
 								}

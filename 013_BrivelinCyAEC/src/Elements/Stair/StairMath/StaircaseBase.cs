@@ -88,11 +88,11 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 
 		private StairCurve mCurveWalkingLineRight;
 
-		internal A.WinderDistributor jl;
+		internal A.WinderDistributor mWinderDistributor;
 
-		internal A.CurveEndKind jm;
+		internal A.CurveEndKind mCurveEndKind;
 
-		internal bool jn;
+		internal bool mIsLandingFlight;
 
 		public StaircaseBase(BaseStairProperties props)
 		{
@@ -340,10 +340,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10504)));
 				}
-				jl = new A.WinderDistributor(this);
+				mWinderDistributor = new A.WinderDistributor(this);
 				// Capacity of one group per input point plus one, which is the most groups the
 				// loop below can register.
-				jl.Reset(mProps.InputPolygon.Points.Count + 1);
+				mWinderDistributor.Reset(mProps.InputPolygon.Points.Count + 1);
 				if (!walkingLine.H(mProps.StairSteps - 1, mProps.Going, mProps.StepHeight))
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10504)));
@@ -432,7 +432,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						}
 						// cntGroups advances only when the group was accepted, so rejected groups
 						// leave no gap in the numbering.
-						if (!repeat && jl.SetZoneRange(cntGroups, startPos, endPos))
+						if (!repeat && mWinderDistributor.SetZoneRange(cntGroups, startPos, endPos))
 						{
 							cntGroups++;
 						}
@@ -444,12 +444,12 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				double rangeStart = 0.0;
 				double rangeEnd = walkingLine.Lenght - 0.5 * mProps.Going;
 				int index = 0;
-				while (index < jl.Zones.Count)
+				while (index < mWinderDistributor.Zones.Count)
 				{
-					A.WinderZone current = jl.Zones[index];
+					A.WinderZone current = mWinderDistributor.Zones[index];
 					// Reads one entry past the current index for the last group. This relies on
 					// the collection's indexer returning null there rather than throwing.
-					A.WinderZone next = jl.Zones[index + 1];
+					A.WinderZone next = mWinderDistributor.Zones[index + 1];
 					if (next != null)
 					{
 						rangeEnd = 0.5 * (current.End + next.Start);
@@ -462,48 +462,48 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				bool retry = true;
 				bool valid = false;
 				long pass = 0L;
-				int cntDivisions = jl.Zones.Count;
+				int cntDivisions = mWinderDistributor.Zones.Count;
 				// Minimum difference, 0.08 m, that the balancing tries to keep between adjacent
 				// values. Entries below it are adjusted and the pass is retried.
 				double minDifference = 0.08;
-				jl.PrepareZones(3, 0.0);
+				mWinderDistributor.PrepareZones(3, 0.0);
 				retry = true;
 				pass = 0L;
 				// Up to 10 full balancing passes. A pass is retried when any group fails, the
 				// overall check fails, or a difference stays below minDifference.
 				for (; retry && pass < 10; pass++)
 				{
-					jl.ResetCurves();
+					mWinderDistributor.ResetCurves();
 					index = 0;
 					valid = true;
 					for (; index < cntDivisions && valid; index++)
 					{
-						valid = jl.Zones[index].Distribute();
+						valid = mWinderDistributor.Zones[index].Distribute();
 					}
 					if (!valid)
 					{
-						jl.IncreaseAllSpreads();
+						mWinderDistributor.IncreaseAllSpreads();
 					}
 					else
 					{
-						retry = !jl.ProjectRightCurve();
+						retry = !mWinderDistributor.ProjectRightCurve();
 						if (retry)
 						{
-							jl.IncreaseAllSpreads();
+							mWinderDistributor.IncreaseAllSpreads();
 						}
 						else
 						{
 							for (index = 0; index < cntDivisions; index++)
 							{
-								if (jl.UpdateMinGoing(index) < minDifference)
+								if (mWinderDistributor.UpdateMinGoing(index) < minDifference)
 								{
-									jl.IncreaseSpread(index);
+									mWinderDistributor.IncreaseSpread(index);
 									retry = true;
 								}
 							}
 							if (!retry)
 							{
-								retry = jl.GetMinGoing() < minDifference;
+								retry = mWinderDistributor.GetMinGoing() < minDifference;
 							}
 						}
 					}
@@ -518,19 +518,19 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						double limit = minDifference / (double)(1 + pass);
 						for (index = 0; index < cntDivisions; index++)
 						{
-							if (jl.UpdateMinGoing(index) < limit)
+							if (mWinderDistributor.UpdateMinGoing(index) < limit)
 							{
-								jl.SetOffset(index, limit);
+								mWinderDistributor.SetOffset(index, limit);
 							}
 						}
-						jl.ResetCurves();
+						mWinderDistributor.ResetCurves();
 						for (index = 0; index < cntDivisions; index++)
 						{
-							jl.Zones[index].Distribute();
+							mWinderDistributor.Zones[index].Distribute();
 						}
-						if (jl.ProjectRightCurve())
+						if (mWinderDistributor.ProjectRightCurve())
 						{
-							retry = jl.GetMinGoing() < limit - 1E-08;
+							retry = mWinderDistributor.GetMinGoing() < limit - 1E-08;
 						}
 						else
 						{
@@ -597,7 +597,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			StairCurve curveRight = CreateHandrailCurve(railDist, 0.1, CurveBorderRight);
 			// Steps are redistributed onto the handrail curves so element positions match the
 			// rail, not the stair border.
-			jl.ProjectSteps(true, curveLeft, curveRight);
+			mWinderDistributor.ProjectSteps(true, curveLeft, curveRight);
 			StairCurve railCurve = (isLeft ? curveLeft : curveRight);
 			Vector2List spline = railCurve.CreateSpline(0.0, top: true);
 			foreach (CurveBaseEle curveBaseEle in railCurve.Elements)
@@ -757,7 +757,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			StairCurve railCurve = null;
 			StairCurve curveLeft = CreateHandrailCurve(0.0 - railDist, 0.1, CurveBorderLeft);
 			StairCurve curveRight = CreateHandrailCurve(railDist, 0.1, CurveBorderRight);
-			jl.ProjectSteps(true, curveLeft, curveRight);
+			mWinderDistributor.ProjectSteps(true, curveLeft, curveRight);
 			railCurve = (isLeft ? curveLeft : curveRight);
 			Vector2List spline = railCurve.CreateSpline(0.0, top: true);
 			return M(isLeft, handrail, railCurve, spline);
@@ -1070,7 +1070,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				double railDist = handrail.HandrailWidth / 2.0;
 				StairCurve curveLeft = CreateHandrailCurve(0.0 - railDist, 0.1, CurveBorderLeft);
 				StairCurve curveRight = CreateHandrailCurve(railDist, 0.1, CurveBorderRight);
-				jl.ProjectSteps(true, curveLeft, curveRight);
+				mWinderDistributor.ProjectSteps(true, curveLeft, curveRight);
 				StairCurve railCurve = ((handrail != mProps.HandrailLeft) ? curveRight : curveLeft);
 				SolidCollList solidCollList = new SolidCollList();
 				NcTree ncTree = new NcTree();
@@ -1770,7 +1770,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10504)));
 				}
-				if (!jl.ProjectSteps(false, borderLeft, borderRight))
+				if (!mWinderDistributor.ProjectSteps(false, borderLeft, borderRight))
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10504)));
 				}
@@ -1895,7 +1895,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			if (left.Stairs.Count < 1 || right.Stairs.Count < 1)
 			{
-				jl.ProjectSteps(true, left, right);
+				mWinderDistributor.ProjectSteps(true, left, right);
 			}
 			StairStepBaseCollection stairStepBaseCollection = new StairStepBaseCollection();
 			for (int i = 0; i <= CurveWalkingLine.CntSteps; i++)
@@ -1910,7 +1910,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			if (sCBase.CurveBorderLeft.Stairs.Count < 1 || sCBase.CurveBorderRight.Stairs.Count < 1)
 			{
-				jl.ProjectSteps(true, sCBase.CurveBorderLeft, sCBase.CurveBorderRight);
+				mWinderDistributor.ProjectSteps(true, sCBase.CurveBorderLeft, sCBase.CurveBorderRight);
 			}
 			StairStepBaseCollection stairStepBaseCollection = new StairStepBaseCollection();
 			for (int i = 0; i <= sCBase.CurveWalkingLine.CntSteps; i++)
@@ -2040,7 +2040,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				int skipLast = 1;
 				// On the last element in mode M the last step is extended by the last going, so
 				// the solid covers the top landing.
-				if (curve.Elements.IndexOf(element) == curve.Elements.Count - 1 && jm == A.CurveEndKind.M)
+				if (curve.Elements.IndexOf(element) == curve.Elements.Count - 1 && mCurveEndKind == A.CurveEndKind.M)
 				{
 					double lastGoing = A.SolidFlight.CalculateSlopeOffset(true, mProps.StepHeight, mProps.Going, mProps.FlightpanelThickness);
 					extension = mProps.Going;
