@@ -3,18 +3,18 @@ using Brivelin.CyMath;
 namespace A
 {
     /// <summary>
-    /// The two end planes of a collar beam axis (its Tag): L cuts the start, M the end.
+    /// The two end planes of a collar beam axis (its Tag): StartPlane cuts the start, EndPlane the end.
     /// </summary>
     internal class CollarBeamEndPlanes
     {
-        public PlanePN L;
+        public PlanePN StartPlane;
 
-        public PlanePN M;
+        public PlanePN EndPlane;
 
         public CollarBeamEndPlanes(PlanePN startPlane, PlanePN endPlane)
         {
-            L = startPlane;
-            M = endPlane;
+            StartPlane = startPlane;
+            EndPlane = endPlane;
         }
     }
 }

@@ -2663,9 +2663,9 @@ namespace A
                                 // The saw points lie half a length before the start and half a
                                 // length past the end, which marks the end each plane cuts.
                                 Vector3 point = rayXYZ.Org - rayXYZ.Dir * 0.5;
-                                NcNode ncNode3 = CncSaws.CNC_PlaceSaw(ncNode2, point, sj.L, null, 0.0);
+                                NcNode ncNode3 = CncSaws.CNC_PlaceSaw(ncNode2, point, sj.StartPlane, null, 0.0);
                                 Vector3 point2 = rayXYZ.Org + rayXYZ.Dir * 1.5;
-                                NcNode ncNode4 = CncSaws.CNC_PlaceSaw(ncNode2, point2, sj.M, null, 0.0);
+                                NcNode ncNode4 = CncSaws.CNC_PlaceSaw(ncNode2, point2, sj.EndPlane, null, 0.0);
                             }
                         }
                         i++;
