@@ -6,26 +6,26 @@ using Brivelin.CyAEC.Elements.Roof;
 namespace A
 {
     /// <summary>
-    /// The roof edges a beam axis ends at: mg at its start, M at its end (either may be null).
+    /// The roof edges a beam axis ends at: StartEdge at its start, EndEdge at its end (either may be null).
     /// Kept as the Tag of a beam's axis (or of the purlin template on it), so the saw cuts at an
     /// edge find the beams that end there.
     /// </summary>
     internal class BeamEndEdges
     {
-        public GarmeZoEdge mg;
+        public GarmeZoEdge StartEdge;
 
-        public GarmeZoEdge M;
+        public GarmeZoEdge EndEdge;
 
         public BeamEndEdges(GarmeZoEdge startEdge, GarmeZoEdge endEdge)
         {
-            mg = startEdge;
-            M = endEdge;
+            StartEdge = startEdge;
+            EndEdge = endEdge;
         }
 
         /// <summary>
         /// The axis of the beam node (its Tag) and the edge pair on it; false if either is missing.
         /// </summary>
-        public static bool L(NcNode node, out RayXYZ axis, out BeamEndEdges edges)
+        public static bool FromNode(NcNode node, out RayXYZ axis, out BeamEndEdges edges)
         {
             axis = node == null ? null : node.Tag as RayXYZ;
             edges = null;
@@ -41,11 +41,11 @@ namespace A
             return edges != null;
         }
 
-        public static BeamEndEdges L(NcNode node)
+        public static BeamEndEdges FromNode(NcNode node)
         {
             RayXYZ axis;
             BeamEndEdges edges;
-            L(node, out axis, out edges);
+            FromNode(node, out axis, out edges);
             return edges;
         }
     }

@@ -1571,12 +1571,12 @@ namespace A
                                                 if (num9 > num8)
                                                 {
                                                     vector8 = rayXYZ3.End - vector5;
-                                                    garmeZoEdge3 = fj.mg;
+                                                    garmeZoEdge3 = fj.StartEdge;
                                                 }
                                                 else
                                                 {
                                                     vector8 = vector5 - rayXYZ3.Org;
-                                                    garmeZoEdge3 = fj.M;
+                                                    garmeZoEdge3 = fj.EndEdge;
                                                 }
                                                 double length3 = vector8.Length;
                                                 if (length3 >= 0.001)
@@ -1682,10 +1682,10 @@ namespace A
             foreach (object obj in nodes)
             {
                 NcNode ncNode = (NcNode)obj;
-                if (BeamEndEdges.L(ncNode, out referenceRay, out fj))
+                if (BeamEndEdges.FromNode(ncNode, out referenceRay, out fj))
                 {
                     Vector3 point;
-                    if (edge == fj.mg)
+                    if (edge == fj.StartEdge)
                     {
                         // The saw point lies 10 beyond the end of the beam that touches the edge.
                         // This marks which end gets the cut.
@@ -1693,7 +1693,7 @@ namespace A
                     }
                     else
                     {
-                        if (edge != fj.M)
+                        if (edge != fj.EndEdge)
                         {
                             continue;
                         }
@@ -1884,20 +1884,20 @@ namespace A
                         foreach (object obj in nodes)
                         {
                             NcNode ncNode = (NcNode)obj;
-                            if (!BeamEndEdges.L(ncNode, out referenceRay, out fj))
+                            if (!BeamEndEdges.FromNode(ncNode, out referenceRay, out fj))
                             {
                                 continue;
                             }
                             Vector3 point;
                             Vector3 rafterEnd;
-                            if (edge == fj.mg)
+                            if (edge == fj.StartEdge)
                             {
                                 point = new Vector3(referenceRay.Org - Vector3.Normalize(referenceRay.Dir) * 10.0);
                                 rafterEnd = new Vector3(referenceRay.Org);
                             }
                             else
                             {
-                                if (edge != fj.M)
+                                if (edge != fj.EndEdge)
                                 {
                                     continue;
                                 }
@@ -2190,7 +2190,7 @@ namespace A
                                         {
                                             // A node whose two ends lie on the same edge is added
                                             // only once, so it is not cut twice.
-                                            if (garmeZoEdge3.Equals(fj.mg) || garmeZoEdge3.Equals(fj.M))
+                                            if (garmeZoEdge3.Equals(fj.StartEdge) || garmeZoEdge3.Equals(fj.EndEdge))
                                             {
                                                 bool flag = false;
                                                 foreach (object obj3 in ncBaseObjCollection2)
@@ -2544,10 +2544,10 @@ namespace A
                     foreach (object obj2 in ncBaseObjCollection)
                     {
                         NcNode ncNode3 = (NcNode)obj2;
-                        BeamEndEdges fj = BeamEndEdges.L(ncNode3);
+                        BeamEndEdges fj = BeamEndEdges.FromNode(ncNode3);
                         if (fj != null)
                         {
-                            if (garmeZoEdge3 == fj.mg || garmeZoEdge3 == fj.M)
+                            if (garmeZoEdge3 == fj.StartEdge || garmeZoEdge3 == fj.EndEdge)
                             {
                                 int num5 = ncBaseObjCollection2.Add(ncNode3);
                             }
