@@ -5,26 +5,26 @@ using Brivelin.CyAEC.Elements.Roof;
 namespace A
 {
     /// <summary>
-    /// Two facing rafters of opposite roof creases: mi and M their creases, ml the horizontal
-    /// line from the first to the second (at height 0), mk the horizontal direction across it
+    /// Two facing rafters of opposite roof creases: FirstCrease and SecondCrease their creases, Line the horizontal
+    /// line from the first to the second (at height 0), Across the horizontal direction across it
     /// (along the ridge), by which collar beams beside the rafters are shifted.
     /// </summary>
     internal class RafterPair
     {
-        public RoofCrease mi;
+        public RoofCrease FirstCrease;
 
-        public RoofCrease M;
+        public RoofCrease SecondCrease;
 
-        public RayXYZ ml;
+        public RayXYZ Line;
 
-        public Vector3 mk;
+        public Vector3 Across;
 
         public RafterPair(RoofCrease firstCrease, RayXYZ firstRafter, RoofCrease secondCrease, RayXYZ secondRafter)
         {
-            mi = firstCrease;
-            M = secondCrease;
-            ml = new RayXYZ(true, new Vector3(firstRafter.Org.x, firstRafter.Org.y, 0.0), new Vector3(secondRafter.Org.x, secondRafter.Org.y, 0.0));
-            mk = Vector3.Normalize(new Vector3(-ml.Dir.y, ml.Dir.x, 0.0));
+            FirstCrease = firstCrease;
+            SecondCrease = secondCrease;
+            Line = new RayXYZ(true, new Vector3(firstRafter.Org.x, firstRafter.Org.y, 0.0), new Vector3(secondRafter.Org.x, secondRafter.Org.y, 0.0));
+            Across = Vector3.Normalize(new Vector3(-Line.Dir.y, Line.Dir.x, 0.0));
         }
 
         /// <summary>
@@ -32,7 +32,7 @@ namespace A
         /// away from the collar (upwards and out). Null without a crease, or if the roof plane
         /// does not reach the collar's height over the line.
         /// </summary>
-        public PlanePN L(RoofCrease crease, double upHeight, double upHeight2)
+        public PlanePN EndPlane(RoofCrease crease, double upHeight, double upHeight2)
         {
             if (crease == null)
             {
@@ -45,7 +45,7 @@ namespace A
             }
             Vector3 normal = Vector3.Normalize(matrix.MultNormalNotNormalize(new Vector3(0.0, 0.0, 1.0)));
             PlanePN plane = new PlanePN(matrix.Origin, normal);
-            RayXYZ line = new RayXYZ(ml);
+            RayXYZ line = new RayXYZ(Line);
             line.Org.z = 0.5 * (upHeight + upHeight2);
             if (line.InterSection(plane) == null)
             {
@@ -58,15 +58,15 @@ namespace A
         /// The plane square to the line at its start (atStart) or end, facing outwards: for a
         /// collar side that has no crease.
         /// </summary>
-        public PlanePN L(bool atStart, double upHeight, double upHeight2)
+        public PlanePN EndPlane(bool atStart, double upHeight, double upHeight2)
         {
-            Vector3 dir = Vector3.Normalize(ml.Dir);
+            Vector3 dir = Vector3.Normalize(Line.Dir);
             double z = 0.5 * (upHeight + upHeight2);
             if (atStart)
             {
-                return new PlanePN(new Vector3(ml.Org.x, ml.Org.y, z), dir * -1.0);
+                return new PlanePN(new Vector3(Line.Org.x, Line.Org.y, z), dir * -1.0);
             }
-            return new PlanePN(new Vector3(ml.End.x, ml.End.y, z), dir);
+            return new PlanePN(new Vector3(Line.End.x, Line.End.y, z), dir);
         }
     }
 }

@@ -98,24 +98,24 @@ namespace A
             double upHeight2 = collarBeam.UpHeight;
             foreach (RafterPair zm in pairs)
             {
-                PlanePN planePN = zm.L(zm.mi, upHeight, upHeight2);
-                PlanePN planePN2 = zm.L(zm.M, upHeight, upHeight2);
+                PlanePN planePN = zm.EndPlane(zm.FirstCrease, upHeight, upHeight2);
+                PlanePN planePN2 = zm.EndPlane(zm.SecondCrease, upHeight, upHeight2);
                 if (planePN == null && planePN2 == null)
                 {
                     continue;
                 }
-                RayXYZ rayXYZ = new RayXYZ(zm.ml);
+                RayXYZ rayXYZ = new RayXYZ(zm.Line);
                 rayXYZ.Org.z = upHeight;
                 // flag is true when an end plane is missing. A beam with a substitute plane is
                 // dropped below if it crosses an existing collar within 0.02.
                 bool flag = planePN == null || planePN2 == null;
                 if (planePN == null)
                 {
-                    planePN = zm.L(true, upHeight, upHeight2);
+                    planePN = zm.EndPlane(true, upHeight, upHeight2);
                 }
                 if (planePN2 == null)
                 {
-                    planePN2 = zm.L(false, upHeight, upHeight2);
+                    planePN2 = zm.EndPlane(false, upHeight, upHeight2);
                 }
                 if (planePN == null)
                 {
@@ -161,11 +161,11 @@ namespace A
                 }
                 case eCollarBeamPos.BothSides:
                 {
-                    // BothSides gives two beams offset by ±width along zm.mk. For example, width
+                    // BothSides gives two beams offset by ±width along zm.Across. For example, width
                     // 0.1 puts their centres 0.2 apart.
                     RayXYZ rayXYZ3 = new RayXYZ(rayXYZ);
-                    rayXYZ3.Org += zm.mk * width;
-                    rayXYZ.Org -= zm.mk * width;
+                    rayXYZ3.Org += zm.Across * width;
+                    rayXYZ.Org -= zm.Across * width;
                     rayXYZ.Tag = new CollarBeamEndPlanes(planePN, planePN2);
                     collarAxes.Add(rayXYZ);
                     rayXYZ3.Tag = new CollarBeamEndPlanes(planePN, planePN2);
@@ -174,14 +174,14 @@ namespace A
                 }
                 case eCollarBeamPos.Left:
                 {
-                    rayXYZ.Org += zm.mk * width;
+                    rayXYZ.Org += zm.Across * width;
                     rayXYZ.Tag = new CollarBeamEndPlanes(planePN, planePN2);
                     collarAxes.Add(rayXYZ);
                     break;
                 }
                 default:
                 {
-                    rayXYZ.Org -= zm.mk * width;
+                    rayXYZ.Org -= zm.Across * width;
                     rayXYZ.Tag = new CollarBeamEndPlanes(planePN, planePN2);
                     collarAxes.Add(rayXYZ);
                     break;
