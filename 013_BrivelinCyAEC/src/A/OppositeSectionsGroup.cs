@@ -7,27 +7,27 @@ using Brivelin.CyAEC.Elements.Roof;
 namespace A
 {
     /// <summary>
-    /// A roof section (mp) and the sections opposite it. Facing rafters are rafter axes of a
+    /// A roof section (Section) and the sections opposite it. Facing rafters are rafter axes of a
     /// crease of each side whose plan lines run against each other on one line.
     /// </summary>
     internal class OppositeSectionsGroup : RoofSectionGroup
     {
-        public RoofSection mp;
+        public RoofSection Section;
 
         private ArrayList mOpposite = new ArrayList();
 
         public OppositeSectionsGroup(RoofSection section, RoofSection opposite)
         {
-            mp = section;
-            M(opposite);
+            Section = section;
+            AddOpposite(opposite);
         }
 
         /// <summary>
         /// Adds a section to the opposite side (once).
         /// </summary>
-        public void M(RoofSection section)
+        public void AddOpposite(RoofSection section)
         {
-            if (section != null && !section.Equals(mp) && !mOpposite.Contains(section))
+            if (section != null && !section.Equals(Section) && !mOpposite.Contains(section))
             {
                 mOpposite.Add(section);
             }
@@ -35,13 +35,13 @@ namespace A
 
         public override bool Contains(RoofSection section)
         {
-            return section != null && (section.Equals(mp) || mOpposite.Contains(section));
+            return section != null && (section.Equals(Section) || mOpposite.Contains(section));
         }
 
-        public override RafterPairList L()
+        public override RafterPairList GetRafterPairs()
         {
             RafterPairList pairs = new RafterPairList();
-            foreach (RoofCrease crease in mp.RoofCreases)
+            foreach (RoofCrease crease in Section.RoofCreases)
             {
                 if (crease.RafterAxisField == null)
                 {

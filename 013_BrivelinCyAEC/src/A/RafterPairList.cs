@@ -10,7 +10,7 @@ namespace A
         /// <summary>
         /// Takes over the pairs of another list.
         /// </summary>
-        public void L(RafterPairList pairs)
+        public void AddPairs(RafterPairList pairs)
         {
             if (pairs != null)
             {

@@ -13,7 +13,7 @@ namespace A
     internal abstract class RoofSectionGroup
     {
         /// <returns>The facing rafter pairs of the group.</returns>
-        public abstract RafterPairList L();
+        public abstract RafterPairList GetRafterPairs();
 
         /// <returns>True if the group holds the section.</returns>
         public abstract bool Contains(RoofSection section);
@@ -21,7 +21,7 @@ namespace A
         /// <summary>
         /// Adds copies of the roof surfaces of all creases of the section, as for one crease.
         /// </summary>
-        public static void M(Matrix34 toLocal, RoofSection section, Poly3List surfaces)
+        public static void AddSurfaces(Matrix34 toLocal, RoofSection section, Poly3List surfaces)
         {
             if (section == null)
             {
@@ -29,7 +29,7 @@ namespace A
             }
             foreach (RoofCrease crease in section.RoofCreases)
             {
-                M(toLocal, crease, surfaces);
+                AddSurfaces(toLocal, crease, surfaces);
             }
         }
 
@@ -37,7 +37,7 @@ namespace A
         /// Adds copies of the crease's roof surfaces, taken into crease coordinates (toLocal), to
         /// the list.
         /// </summary>
-        public static void M(Matrix34 toLocal, RoofCrease crease, Poly3List surfaces)
+        public static void AddSurfaces(Matrix34 toLocal, RoofCrease crease, Poly3List surfaces)
         {
             if (crease == null || crease.CreaseReference == null)
             {

@@ -9,7 +9,7 @@ namespace A
     internal class RoofSectionGroupList : ArrayList
     {
         /// <returns>The group holding both sections, or null.</returns>
-        public RoofSectionGroup acn(RoofSection section, RoofSection opposite)
+        public RoofSectionGroup Find(RoofSection section, RoofSection opposite)
         {
             foreach (RoofSectionGroup group in this)
             {
@@ -24,12 +24,12 @@ namespace A
         /// <summary>
         /// Registers the pair of opposite sections.
         /// </summary>
-        public int L(RoofSection section, RoofSection opposite)
+        public int Register(RoofSection section, RoofSection opposite)
         {
             return Add(new OppositeSectionsGroup(section, opposite));
         }
 
-        public int L(RoofSectionGroup group)
+        public int Register(RoofSectionGroup group)
         {
             return Add(group);
         }

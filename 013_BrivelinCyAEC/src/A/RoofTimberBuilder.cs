@@ -2246,7 +2246,7 @@ namespace A
                 {
                     Matrix34 m = Matrix34.Invert(roofCrease.GetMatrix());
                     Poly3List poly3List = new Poly3List();
-                    RoofSectionGroup.M(m, roofCrease, poly3List);
+                    RoofSectionGroup.AddSurfaces(m, roofCrease, poly3List);
                     Poly3List poly3List2 = new Poly3List();
                     Poly2List poly2List = new Poly2List();
                     foreach (object obj in poly3List)
@@ -2578,19 +2578,19 @@ namespace A
                     // exists, the other section is added to it.
                     if (roofSection.OppositeSection != null)
                     {
-                        RoofSectionGroup jm = tm.acn(roofSection, roofSection.OppositeSection);
+                        RoofSectionGroup jm = tm.Find(roofSection, roofSection.OppositeSection);
                         if (jm == null)
                         {
-                            int num = tm.L(roofSection, roofSection.OppositeSection);
+                            int num = tm.Register(roofSection, roofSection.OppositeSection);
                         }
                         else
                         {
                             OppositeSectionsGroup pm = jm as OppositeSectionsGroup;
                             if (pm != null)
                             {
-                                if (!roofSection.Equals(pm.mp))
+                                if (!roofSection.Equals(pm.Section))
                                 {
-                                    pm.M(roofSection);
+                                    pm.AddOpposite(roofSection);
                                 }
                             }
                         }
@@ -2601,7 +2601,7 @@ namespace A
                 {
                     if (roofSection2.OppositeSection == null)
                     {
-                        tm.L(new SingleSectionGroup(roofSection2));
+                        tm.Register(new SingleSectionGroup(roofSection2));
                     }
                 }
                 RoofCrease defaultCrease = mRoofElement.RoofProps.DefaultCrease;
@@ -2618,8 +2618,8 @@ namespace A
                     RoofSectionGroup jm2 = (RoofSectionGroup)obj;
                     if (jm2 is OppositeSectionsGroup)
                     {
-                        RafterPairList lm2 = jm2.L();
-                        lm.L(lm2);
+                        RafterPairList lm2 = jm2.GetRafterPairs();
+                        lm.AddPairs(lm2);
                         ComputeCollarBeams(templateCollarBeam, lm2, ref rayXYZArray);
                     }
                 }
@@ -2628,7 +2628,7 @@ namespace A
                     RoofSectionGroup jm3 = (RoofSectionGroup)obj2;
                     if (!(jm3 is OppositeSectionsGroup))
                     {
-                        lm.L(jm3.L());
+                        lm.AddPairs(jm3.GetRafterPairs());
                     }
                 }
                 NcNode ncNode = (tree.Root as NcNode).CreateLogicalNode(PP.L(57018));

@@ -14,7 +14,7 @@ namespace A
             mSection = section;
         }
 
-        public override RafterPairList L()
+        public override RafterPairList GetRafterPairs()
         {
             return new RafterPairList();
         }

@@ -385,7 +385,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 					}
 
                     Poly3List sectionSurfaces = new Poly3List();
-					A.RoofSectionGroup.M(mat34, section, sectionSurfaces);
+					A.RoofSectionGroup.AddSurfaces(mat34, section, sectionSurfaces);
                     if (FlagSet.AnyFlagsSet(surfaceFlags, RoofSurfaceFlags.NoDormer))
                     {
                         // Only the first surface decides: a section whose first surface comes from
