@@ -6,16 +6,16 @@ using Brivelin.CyNcStruct.Lib3D;
 namespace A
 {
     /// <summary>
-    /// Cross section (lv: width, height) of a beam that runs along a roof edge (hip, valley,
+    /// Cross section (Size: width, height) of a beam that runs along a roof edge (hip, valley,
     /// valley flashing), and the geometry for it.
     /// </summary>
     internal class EdgeBeamSection
     {
-        public Vector2 lv;
+        public Vector2 Size;
 
         public EdgeBeamSection(Vector2 size)
         {
-            lv = new Vector2(size);
+            Size = new Vector2(size);
         }
 
         /// <summary>
@@ -23,7 +23,7 @@ namespace A
         /// surfaces meeting there, their normals upwards: the beam's top is sawn to them.
         /// False if the edge has no two surfaces.
         /// </summary>
-        public bool L(GarmeZoEdge edge, ref RayXYZ axis, ref PlanePN parentPlane, ref PlanePN neighbourPlane)
+        public bool GetAxisAndPlanes(GarmeZoEdge edge, ref RayXYZ axis, ref PlanePN parentPlane, ref PlanePN neighbourPlane)
         {
             if (edge == null || edge.Info == null || edge.Info.ParentSurface == null || edge.Info.NeighbourSurface == null)
             {

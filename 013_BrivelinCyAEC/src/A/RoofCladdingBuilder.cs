@@ -1827,7 +1827,7 @@ namespace A
 						EdgeBeamSection valley = new EdgeBeamSection(new Vector2(page.sizeY, this.roofElement.RoofProps.CladdingProps.ValleyFlushingThickness));
 						PlanePN firstPlane = new PlanePN();
 						PlanePN secondPlane = new PlanePN();
-						if (valley.L(edge, ref valleyRay, ref firstPlane, ref secondPlane))
+						if (valley.GetAxisAndPlanes(edge, ref valleyRay, ref firstPlane, ref secondPlane))
 						{
 							// The saw is placed at the solid board's XY plane first, with both cut
 							// planes moved down by the flashing offset, which matches the offset

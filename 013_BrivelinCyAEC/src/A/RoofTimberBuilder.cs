@@ -733,7 +733,7 @@ namespace A
                     if (rayXYZ.Dir.z < 0.0)
                     {
                         rayXYZ = RayXYZ.Turn180(rayXYZ);
-                        ncNode = parentNode.CreateBeamNode(true, ResourceHelper.GetString(PP.L(17264)), rayXYZ, eAxisPosture.eZNeg, size.lv.x, size.lv.y, mRoofElement.MatRafter);
+                        ncNode = parentNode.CreateBeamNode(true, ResourceHelper.GetString(PP.L(17264)), rayXYZ, eAxisPosture.eZNeg, size.Size.x, size.Size.y, mRoofElement.MatRafter);
                         endPlanePN = new PlanePN(rayXYZ.Org, dormerPlaneNormal);
                         startPlanePN = null;
                         // The saw reference point is taken from the beam's page, not from the
@@ -742,7 +742,7 @@ namespace A
                     }
                     else
                     {
-                        ncNode = parentNode.CreateBeamNode(true, ResourceHelper.GetString(PP.L(17264)), rayXYZ, eAxisPosture.eZPos, size.lv.x, size.lv.y, mRoofElement.MatRafter);
+                        ncNode = parentNode.CreateBeamNode(true, ResourceHelper.GetString(PP.L(17264)), rayXYZ, eAxisPosture.eZPos, size.Size.x, size.Size.y, mRoofElement.MatRafter);
                         endPlanePN = new PlanePN(rayXYZ.Org, dormerPlaneNormal);
                         startPlanePN = null;
                         sawPoint = new NcPage(ncNode, eRefPageTyp.eRafterB, true).GetRay(0.0, 0.0).Org;
@@ -750,12 +750,12 @@ namespace A
                 }
                 else
                 {
-                    if (!size.L(edge, ref rayXYZ, ref endPlanePN, ref startPlanePN))
+                    if (!size.GetAxisAndPlanes(edge, ref rayXYZ, ref endPlanePN, ref startPlanePN))
                     {
                         return null;
                     }
                     sawPoint = rayXYZ.Org.Clone() as Vector3;
-                    ncNode = parentNode.CreateBeamNode(true, ResourceHelper.GetString(PP.L(17264)), rayXYZ, eAxisPosture.eYPos, size.lv.x, size.lv.y, mRoofElement.MatRafter);
+                    ncNode = parentNode.CreateBeamNode(true, ResourceHelper.GetString(PP.L(17264)), rayXYZ, eAxisPosture.eYPos, size.Size.x, size.Size.y, mRoofElement.MatRafter);
                 }
                 if (ncNode == null)
                 {
@@ -795,7 +795,7 @@ namespace A
                 {
                     return null;
                 }
-                if (!size.L(edge, ref rayXYZ, ref planePN, ref planePN2))
+                if (!size.GetAxisAndPlanes(edge, ref rayXYZ, ref planePN, ref planePN2))
                 {
                     return null;
                 }
@@ -808,8 +808,8 @@ namespace A
                 // second is mirrored so that both rise.
                 RayXYZ rayXYZ2 = new RayXYZ(0.0, 0.0, vector.z, -vector.y);
                 RayXYZ rayXYZ3 = new RayXYZ(0.0, 0.0, -vector2.z, vector2.y);
-                RayXYZ rayHoriz1 = new RayXYZ(-0.5 * size.lv.x, 0.0, 0.0, 1.0);
-                RayXYZ rayHoriz2 = new RayXYZ(0.5 * size.lv.x, 0.0, 0.0, 1.0);
+                RayXYZ rayHoriz1 = new RayXYZ(-0.5 * size.Size.x, 0.0, 0.0, 1.0);
+                RayXYZ rayHoriz2 = new RayXYZ(0.5 * size.Size.x, 0.0, 0.0, 1.0);
                 Vector3 vector3 = RayXYZ.InterSectionTwoRays(rayXYZ2, rayHoriz1);
                 Vector3 vector4 = RayXYZ.InterSectionTwoRays(rayXYZ3, rayHoriz1);
                 Vector3 vector5 = RayXYZ.InterSectionTwoRays(rayXYZ2, rayHoriz2);
@@ -840,7 +840,7 @@ namespace A
                     // unchanged.
                     rayXYZ.Org += matrix.MultNormalNotNormalize(new Vector3(0.0, 0.0, num));
                 }
-                ncNode = parentNode.CreateBeamNode(true, ResourceHelper.GetString(PP.L(24329)), rayXYZ, eAxisPosture.eYPos, size.lv.x, size.lv.y, mRoofElement.MatRafter);
+                ncNode = parentNode.CreateBeamNode(true, ResourceHelper.GetString(PP.L(24329)), rayXYZ, eAxisPosture.eYPos, size.Size.x, size.Size.y, mRoofElement.MatRafter);
                 if (ncNode == null)
                 {
                     return null;
