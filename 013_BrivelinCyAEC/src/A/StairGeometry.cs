@@ -92,9 +92,9 @@ namespace A
             {
                 return false;
             }
-            bool usable = line.L;
+            bool usable = line.Active;
             result = new WalkingLineSegment(moved.p1, moved.p2);
-            result.L = usable;
+            result.Active = usable;
             return true;
         }
 

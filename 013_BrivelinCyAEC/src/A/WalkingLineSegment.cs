@@ -14,7 +14,7 @@ namespace A
         /// <summary>
         /// True while the line is usable; a new line is.
         /// </summary>
-        public bool L = true;
+        public bool Active = true;
 
         public WalkingLineSegment() : base(0, 0, 0, 0)
         {
@@ -26,32 +26,32 @@ namespace A
 
         public WalkingLineSegment(WalkingLineSegment source) : base(source)
         {
-            L = source.L;
+            Active = source.Active;
         }
 
         /// <summary> Start x. </summary>
-        public double OL
+        public double StartX
         {
             get { return p1.x; }
             set { p1.x = value; }
         }
 
         /// <summary> Start y. </summary>
-        public double NL
+        public double StartY
         {
             get { return p1.y; }
             set { p1.y = value; }
         }
 
         /// <summary> End x. </summary>
-        public double XL
+        public double EndX
         {
             get { return p2.x; }
             set { p2.x = value; }
         }
 
         /// <summary> End y. </summary>
-        public double IL
+        public double EndY
         {
             get { return p2.y; }
             set { p2.y = value; }
@@ -60,36 +60,36 @@ namespace A
         /// <summary>
         /// Length of the line.
         /// </summary>
-        public double YL()
+        public double GetLength()
         {
-            double dx = XL - OL;
-            double dy = IL - NL;
+            double dx = EndX - StartX;
+            double dy = EndY - StartY;
             return Math.Sqrt(dx * dx + dy * dy);
         }
 
         /// <summary>
         /// The direction of the line (end minus start).
         /// </summary>
-        public void YL(out double dx, out double dy)
+        public void GetDelta(out double dx, out double dy)
         {
-            dx = XL - OL;
-            dy = IL - NL;
+            dx = EndX - StartX;
+            dy = EndY - StartY;
         }
 
         /// <summary>
         /// True if the two lines cross inside both of them. Lines that only touch at their ends
         /// (as neighbours on a walking line do) and parallel lines do not count.
         /// </summary>
-        public static bool YL(WalkingLineSegment a, WalkingLineSegment b)
+        public static bool Crosses(WalkingLineSegment a, WalkingLineSegment b)
         {
-            double ax = a.XL - a.OL, ay = a.IL - a.NL;
-            double bx = b.XL - b.OL, by = b.IL - b.NL;
+            double ax = a.EndX - a.StartX, ay = a.EndY - a.StartY;
+            double bx = b.EndX - b.StartX, by = b.EndY - b.StartY;
             double denom = ax * by - ay * bx;
             if (Math.Abs(denom) < 1e-12)
             {
                 return false;
             }
-            double cx = b.OL - a.OL, cy = b.NL - a.NL;
+            double cx = b.StartX - a.StartX, cy = b.StartY - a.StartY;
             double t = (cx * by - cy * bx) / denom;
             double u = (cx * ay - cy * ax) / denom;
             const double tol = 1e-8;

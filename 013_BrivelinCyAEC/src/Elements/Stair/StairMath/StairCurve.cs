@@ -377,8 +377,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         // Winkel zwischen 2 Strecken
         internal static double dGetAngle(WalkingLineSegment SC1, WalkingLineSegment SC2) {
             double dPI2 = Math.PI * 2;
-            double dDelX = SC1.XL - SC1.OL;
-            double dDelY = SC1.IL - SC1.NL;
+            double dDelX = SC1.EndX - SC1.StartX;
+            double dDelY = SC1.EndY - SC1.StartY;
             if (Util.Abs(dDelX) < 1e-8) {
                 if (Util.Abs(dDelY) < 1e-8) {
                     return 500;
@@ -386,8 +386,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             }
             double dPEins = Util.Atan2(dDelY, dDelX);
 
-            dDelX = SC2.OL - SC2.XL;
-            dDelY = SC2.NL - SC2.IL;
+            dDelX = SC2.StartX - SC2.EndX;
+            dDelY = SC2.StartY - SC2.EndY;
 
             if (Util.Abs(dDelX) < 1e-8) {
                 if (Util.Abs(dDelY) < 1e-8) {
@@ -455,7 +455,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             if (Util.Abs(dA - Math.PI) < 1e-8) {
                 return false;
             }
-            if (SC1.L == false) {
+            if (SC1.Active == false) {
                 return false;
             }
             double dWin = dA;
@@ -465,24 +465,24 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             double dD1 = Math.PI - dWin;
             double dBrt = Util.Abs(dRadius) * Util.Tan(dD1 / 2);
 
-            double dx = SC1.XL - SC1.OL;
-            double dy = SC1.IL - SC1.NL;
+            double dx = SC1.EndX - SC1.StartX;
+            double dy = SC1.EndY - SC1.StartY;
             double dLen = Math.Sqrt(dx * dx + dy * dy);
             if (dLen < 1e-8) {
                 return false;
             }
             double dXC1 = dx / dLen;
             double dYC1 = dy / dLen;
-            SC1.OL = SC1.OL + dBrt * dXC1;
-            SC1.NL = SC1.NL + dBrt * dYC1;
+            SC1.StartX = SC1.StartX + dBrt * dXC1;
+            SC1.StartY = SC1.StartY + dBrt * dYC1;
 
             // If the line is shorter than the tangent length, it is flagged as used up (L false)
             // and its end is pushed forward by the same amount.
             if (dLen < (dBrt - 1e-8)) // kurze Linie, Spitz !!!!
             {
-                SC1.L = false;
-                SC1.XL = SC1.XL + dBrt * dXC1;
-                SC1.IL = SC1.IL + dBrt * dYC1;
+                SC1.Active = false;
+                SC1.EndX = SC1.EndX + dBrt * dXC1;
+                SC1.EndY = SC1.EndY + dBrt * dYC1;
             }
             return true;
         }
@@ -501,7 +501,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             if (Util.Abs(dA - Math.PI) < 1e-8) {
                 return false;
             }
-            if (SC1.L == false) {
+            if (SC1.Active == false) {
                 return false;
             }
             double dWin = dA;
@@ -511,21 +511,21 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             double dD1 = Math.PI - dWin;
             double dBrt = Util.Abs(dRadius) * Util.Tan(dD1 / 2);
 
-            double dx = SC1.OL - SC1.XL;
-            double dy = SC1.NL - SC1.IL;
+            double dx = SC1.StartX - SC1.EndX;
+            double dy = SC1.StartY - SC1.EndY;
             double dLen = Math.Sqrt(dx * dx + dy * dy);
             if (dLen < 1e-8) {
                 return false;
             }
             double dXC1 = dx / dLen;
             double dYC1 = dy / dLen;
-            SC1.XL = SC1.XL + dBrt * dXC1;
-            SC1.IL = SC1.IL + dBrt * dYC1;
+            SC1.EndX = SC1.EndX + dBrt * dXC1;
+            SC1.EndY = SC1.EndY + dBrt * dYC1;
 
             if (dBrt > (dLen - 1e-8)) // kurze Linie, Spitz !!!!
             {
-                SC1.OL = SC1.OL + dBrt * dXC1;
-                SC1.NL = SC1.NL + dBrt * dYC1;
+                SC1.StartX = SC1.StartX + dBrt * dXC1;
+                SC1.StartY = SC1.StartY + dBrt * dYC1;
             }
             return true;
         }
@@ -533,13 +533,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         // an curve eine Gerade setzen
         internal bool dAskW(int I, WalkingLineSegment SC1) {
             try {
-                if (!SC1.L) { return false; }
+                if (!SC1.Active) { return false; }
                 if (I == elements.Count) {
                     int add = elements.Add(new LinearStairCurve());
                 } else {
                     elements[I] = new LinearStairCurve();
                 }
-                bool b = elements[I].SetElement(SC1.OL, SC1.NL, SC1.XL, SC1.IL);
+                bool b = elements[I].SetElement(SC1.StartX, SC1.StartY, SC1.EndX, SC1.EndY);
                 elements[I].SetStartX(length);
                 length = length + elements[I].GetElemLenght();
                 return true;
@@ -551,14 +551,14 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         // an curve einen Bogen zum Endpunkt setzen
         internal bool dAskLinie(int iRows, double dEndeX, double dEndeY, WalkingLineSegment T) {
             try {
-                double dDelX = dEndeX - T.OL;
-                double dDelY = dEndeY - T.NL;
+                double dDelX = dEndeX - T.StartX;
+                double dDelY = dEndeY - T.StartY;
                 double dLen = Math.Sqrt(dDelX * dDelX + dDelY * dDelY);
                 if (dLen < 1e-8) {
                     return false;
                 }
 
-                double dRadius = T.YL();
+                double dRadius = T.GetLength();
                 if (dRadius < 1e-8) {
                     return false;
                 }
@@ -566,22 +566,22 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                     return false;
                 }
                 WalkingLineSegment SC1 = new WalkingLineSegment();
-                SC1.XL = T.OL;
-                SC1.IL = T.NL;
-                SC1.OL = T.OL - dDelY;
-                SC1.NL = T.NL + dDelX;
+                SC1.EndX = T.StartX;
+                SC1.EndY = T.StartY;
+                SC1.StartX = T.StartX - dDelY;
+                SC1.StartY = T.StartY + dDelX;
 
-                dDelX = dEndeX - T.XL;
-                dDelY = dEndeY - T.IL;
+                dDelX = dEndeX - T.EndX;
+                dDelY = dEndeY - T.EndY;
                 dLen = Math.Sqrt(dDelX * dDelX + dDelY * dDelY);
                 if (dLen < 1e-8) {
                     return false;
                 }
                 WalkingLineSegment SC2 = new WalkingLineSegment();
-                SC2.OL = T.XL;
-                SC2.NL = T.IL;
-                SC2.XL = T.XL + dDelY;
-                SC2.IL = T.IL - dDelX;
+                SC2.StartX = T.EndX;
+                SC2.StartY = T.EndY;
+                SC2.EndX = T.EndX + dDelY;
+                SC2.EndY = T.EndY - dDelX;
 
                 return dAskBogenRadius(iRows, dLen, SC1, SC2);
             } catch {
@@ -597,7 +597,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 } else {
                     elements[iRows] = new ArcStairCurve();
                 }
-                bool b = elements[iRows].SetElement(dwl1.OL, dwl1.NL, dwl1.XL, dwl1.IL);
+                bool b = elements[iRows].SetElement(dwl1.StartX, dwl1.StartY, dwl1.EndX, dwl1.EndY);
                 elements[iRows].M(dRadius, dA);
                 elements[iRows].SetStartX(length);
                 length = length + elements[iRows].GetElemLenght();
@@ -650,27 +650,27 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 wa.x = dcos * worig.x + dsin * wnorm.x;
                 wa.y = dcos * worig.y + dsin * wnorm.y;
 
-                dl1m.OL = wr1e.x + drwr1 * wa.x;
-                dl1m.NL = wr1e.y + drwr1 * wa.y;
+                dl1m.StartX = wr1e.x + drwr1 * wa.x;
+                dl1m.StartY = wr1e.y + drwr1 * wa.y;
 
-                dl1m.XL = wr2a.x - drwr2 * wa.x;
-                dl1m.IL = wr2a.y - drwr2 * wa.y;
-                if (wr1.O(dl1m.OL, dl1m.NL, 1e-8)) {
-                    if (wr2.O(dl1m.XL, dl1m.IL, 1e-8)) {
+                dl1m.EndX = wr2a.x - drwr2 * wa.x;
+                dl1m.EndY = wr2a.y - drwr2 * wa.y;
+                if (wr1.O(dl1m.StartX, dl1m.StartY, 1e-8)) {
+                    if (wr2.O(dl1m.EndX, dl1m.EndY, 1e-8)) {
                         dl1 = dl1m;
                         return true;
                     }
                 }
                 wa.x = dcos * worig.x - dsin * wnorm.x;
                 wa.y = dcos * worig.y - dsin * wnorm.y;
-                dl1m1.OL = wr1e.x + drwr1 * wa.x;
-                dl1m1.NL = wr1e.y + drwr1 * wa.y;
+                dl1m1.StartX = wr1e.x + drwr1 * wa.x;
+                dl1m1.StartY = wr1e.y + drwr1 * wa.y;
 
-                dl1m1.XL = wr2a.x - drwr2 * wa.x;
-                dl1m1.IL = wr2a.y - drwr2 * wa.y;
+                dl1m1.EndX = wr2a.x - drwr2 * wa.x;
+                dl1m1.EndY = wr2a.y - drwr2 * wa.y;
 
-                if (wr1.O(dl1m1.OL, dl1m1.NL, 1e-8)) {
-                    if (wr2.O(dl1m1.XL, dl1m1.IL, 1e-8)) {
+                if (wr1.O(dl1m1.StartX, dl1m1.StartY, 1e-8)) {
+                    if (wr2.O(dl1m1.EndX, dl1m1.EndY, 1e-8)) {
                         dl1 = dl1m1;
                         return true;
                     }
@@ -688,13 +688,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             wa.x = ndcos * worig.x + ndsin * wnorm.x;
             wa.y = ndcos * worig.y + ndsin * wnorm.y;
 
-            dl1a.OL = wr1e.x + drwr1 * wa.x;
-            dl1a.NL = wr1e.y + drwr1 * wa.y;
-            dl1a.XL = wr2a.x + drwr2 * wa.x;
-            dl1a.IL = wr2a.y + drwr2 * wa.y;
+            dl1a.StartX = wr1e.x + drwr1 * wa.x;
+            dl1a.StartY = wr1e.y + drwr1 * wa.y;
+            dl1a.EndX = wr2a.x + drwr2 * wa.x;
+            dl1a.EndY = wr2a.y + drwr2 * wa.y;
 
-            if (wr1.O(dl1a.OL, dl1a.NL, 1e-8)) {
-                if (wr2.O(dl1a.XL, dl1a.IL, 1e-8)) {
+            if (wr1.O(dl1a.StartX, dl1a.StartY, 1e-8)) {
+                if (wr2.O(dl1a.EndX, dl1a.EndY, 1e-8)) {
                     dl1 = dl1a;
                     return true;
                 }
@@ -702,13 +702,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             wa.x = ndcos * worig.x - ndsin * wnorm.x;
             wa.y = ndcos * worig.y - ndsin * wnorm.y;
 
-            dl1e.OL = wr1e.x + drwr1 * wa.x;
-            dl1e.NL = wr1e.y + drwr1 * wa.y;
-            dl1e.XL = wr2a.x + drwr2 * wa.x;
-            dl1e.IL = wr2a.y + drwr2 * wa.y;
+            dl1e.StartX = wr1e.x + drwr1 * wa.x;
+            dl1e.StartY = wr1e.y + drwr1 * wa.y;
+            dl1e.EndX = wr2a.x + drwr2 * wa.x;
+            dl1e.EndY = wr2a.y + drwr2 * wa.y;
 
-            if (wr1.O(dl1e.OL, dl1e.NL, 1e-8)) {
-                if (wr2.O(dl1e.XL, dl1e.IL, 1e-8)) {
+            if (wr1.O(dl1e.StartX, dl1e.StartY, 1e-8)) {
+                if (wr2.O(dl1e.EndX, dl1e.EndY, 1e-8)) {
                     dl1 = dl1e;
                     return true;
                 }
@@ -718,28 +718,28 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
 
         internal bool dAskE(double dR, WalkingLineSegment a, out CurveBaseEle B) {
             B = new ArcStairCurve();
-            if (a.YL() < 1e-8) {
+            if (a.GetLength() < 1e-8) {
                 return false;
             }
 
             double dDelx = 0;
             double dDely = 0;
-            a.YL(out dDelx, out dDely);
+            a.GetDelta(out dDelx, out dDely);
             // Starts the arc's end line at direction atan2 minus 180 degrees plus 2·dR (dR taken
             // in degrees) and |width| long. If that gives a straight pass, the line is turned a
             // further 90 degrees.
             double dW = A.StairGeometry.L(dDely, dDelx) * 180.0 / Math.PI - 180.0 + 2 * dR;
             WalkingLineSegment di1 = new WalkingLineSegment();
             WalkingLineSegment filar = new WalkingLineSegment(a);
-            if (filar.YL() < 1e-8) {
+            if (filar.GetLength() < 1e-8) {
                 return false;
             }
-            di1.XL = filar.OL;
-            di1.IL = filar.NL;
+            di1.EndX = filar.StartX;
+            di1.EndY = filar.StartY;
 
             // Einheitsvektoren
-            di1.OL = filar.OL + Util.Cos(dW * Math.PI / 180.0) * Util.Abs(width);
-            di1.NL = filar.NL + Util.Sin(dW * Math.PI / 180.0) * Util.Abs(width);
+            di1.StartX = filar.StartX + Util.Cos(dW * Math.PI / 180.0) * Util.Abs(width);
+            di1.StartY = filar.StartY + Util.Sin(dW * Math.PI / 180.0) * Util.Abs(width);
 
             double dA = dGetAngle(di1, filar);
             double dR0 = this.GetRadius(dA);
@@ -747,19 +747,19 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 dR0 = Util.Abs(width);
                 dDelx = Util.Cos((dW + 90) * Math.PI / 180) * dR0;
                 dDely = Util.Sin((dW + 90) * Math.PI / 180) * dR0;
-                di1.XL = di1.OL;
-                di1.IL = di1.NL;
-                di1.OL = di1.XL + dDelx;
-                di1.NL = di1.IL + dDely;
+                di1.EndX = di1.StartX;
+                di1.EndY = di1.StartY;
+                di1.StartX = di1.EndX + dDelx;
+                di1.StartY = di1.EndY + dDely;
                 dA = dGetAngle(di1, filar);
                 if (dAskEP(dR0, dA, ref di1)) {
-                    B.SetElement(di1.OL, di1.NL, di1.XL, di1.IL);
+                    B.SetElement(di1.StartX, di1.StartY, di1.EndX, di1.EndY);
                     B.M(dR0, dA);
                     return true;
                 }
             } else {
                 if (dAskEP(dR0, dA, ref di1)) {
-                    bool bNix = B.SetElement(di1.OL, di1.NL, di1.XL, di1.IL);
+                    bool bNix = B.SetElement(di1.StartX, di1.StartY, di1.EndX, di1.EndY);
                     B.M(dR0, dA);
                     return true;
                 }
@@ -769,23 +769,23 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
 
         internal bool dAskP(double dR, WalkingLineSegment a, out CurveBaseEle B) {
             B = new ArcStairCurve();
-            if (a.YL() < 1e-8) {
+            if (a.GetLength() < 1e-8) {
                 return false;
             }
 
             double dDelx;
             double dDely;
-            a.YL(out dDelx, out dDely);
+            a.GetDelta(out dDelx, out dDely);
             double dW = A.StairGeometry.L(dDely, dDelx) * 180.0 / Math.PI + 2 * dR;
             WalkingLineSegment filar = new WalkingLineSegment(a);
             WalkingLineSegment di1 = new WalkingLineSegment();
-            di1.OL = filar.XL;
-            di1.NL = filar.IL;
+            di1.StartX = filar.EndX;
+            di1.StartY = filar.EndY;
 
 
             // Einheitsvektoren
-            di1.XL = di1.OL + Util.Cos(dW * Math.PI / 180.0) * Util.Abs(width);
-            di1.IL = di1.NL + Util.Sin(dW * Math.PI / 180.0) * Util.Abs(width);
+            di1.EndX = di1.StartX + Util.Cos(dW * Math.PI / 180.0) * Util.Abs(width);
+            di1.EndY = di1.StartY + Util.Sin(dW * Math.PI / 180.0) * Util.Abs(width);
 
             double dA = dGetAngle(filar, di1);
             double dR0 = this.GetRadius(dA);
@@ -793,21 +793,21 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 dR0 = Util.Abs(width);
                 dDelx = Util.Cos((dW + 90) * Math.PI / 180) * dR0;
                 dDely = Util.Sin((dW + 90) * Math.PI / 180) * dR0;
-                di1.OL = di1.XL;
-                di1.NL = di1.IL;
-                di1.XL = di1.OL + dDelx;
-                di1.IL = di1.NL + dDely;
-                filar.XL = di1.OL;
-                filar.IL = di1.NL;
+                di1.StartX = di1.EndX;
+                di1.StartY = di1.EndY;
+                di1.EndX = di1.StartX + dDelx;
+                di1.EndY = di1.StartY + dDely;
+                filar.EndX = di1.StartX;
+                filar.EndY = di1.StartY;
                 dA = dGetAngle(filar, di1);
                 if (dAskEP(dR0, dA, ref filar)) {
-                    B.SetElement(filar.OL, filar.NL, filar.XL, filar.IL);
+                    B.SetElement(filar.StartX, filar.StartY, filar.EndX, filar.EndY);
                     B.M(dR0, dA);
                     return true;
                 }
             } else {
                 if (dAskEP(dR0, dA, ref filar)) {
-                    bool bNix = B.SetElement(filar.OL, filar.NL, filar.XL, filar.IL);
+                    bool bNix = B.SetElement(filar.StartX, filar.StartY, filar.EndX, filar.EndY);
                     B.M(dR0, dA);
                     return true;
                 }
@@ -822,7 +822,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             double dA = dGetAngle(a, b);       // Winkel
             double dR = GetRadius(dA);         // Radius
             if (dAskEP(dR, dA, ref a)) {
-                bool l = B.SetElement(a.OL, a.NL, a.XL, a.IL);
+                bool l = B.SetElement(a.StartX, a.StartY, a.EndX, a.EndY);
                 B.M(dR, dA);
                 return true;
             }
@@ -871,7 +871,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             {
                 // Left arc: the tangent at the mid point is the radius direction minus 90 degrees,
                 // put into [0, 2π).
-                dd = A.StairGeometry.L(SCN.IL - SCN.NL, SCN.XL - SCN.OL) - Math.PI * 0.5;
+                dd = A.StairGeometry.L(SCN.EndY - SCN.StartY, SCN.EndX - SCN.StartX) - Math.PI * 0.5;
                 if (Util.Abs(dd) < 1e-8) {
                     dd = 0;
                 }
@@ -879,7 +879,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                     dd = dd + dble; // Quadrant 3, 4 -> Win >= 0  < 360
                 }
             } else {
-                dd = A.StairGeometry.L(SCN.IL - SCN.NL, SCN.XL - SCN.OL) + Math.PI * 0.5;
+                dd = A.StairGeometry.L(SCN.EndY - SCN.StartY, SCN.EndX - SCN.StartX) + Math.PI * 0.5;
                 if (Util.Abs(dd) < 1e-8) {
                     dd = 0;
                 }
@@ -926,18 +926,18 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         /// the fillet arc between them. Returns false when they are parallel or a trim fails.
         /// </summary>
         internal bool dAskWirkung(WalkingLineSegment dw1, WalkingLineSegment dw2) {
-            if (dw1.YL() < 1e-8) {
+            if (dw1.GetLength() < 1e-8) {
                 return false;
             }
-            if (dw2.YL() < 1e-8) {
+            if (dw2.GetLength() < 1e-8) {
                 return false;
             }
-            dw1.L = true;
-            dw2.L = true;
+            dw1.Active = true;
+            dw2.Active = true;
             Vector2 pt = new Vector2();
             if (dw1.IntersectLine((Line2)dw2, pt) != Line2.IntersectLineResult.Parallel) {
-                dw1.XL = dw2.OL = pt.x;
-                dw1.IL = dw2.NL = pt.y;
+                dw1.EndX = dw2.StartX = pt.x;
+                dw1.EndY = dw2.StartY = pt.y;
 
                 double dA = dGetAngle(dw1, dw2);       // Winkel
                 double dR = GetRadius(dA);             // Radius
@@ -953,18 +953,18 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         }
 
         internal bool dAskWirkung(double dR, WalkingLineSegment dw1, WalkingLineSegment dw2) {
-            if (dw1.YL() < 1e-8) {
+            if (dw1.GetLength() < 1e-8) {
                 return false;
             }
-            if (dw2.YL() < 1e-8) {
+            if (dw2.GetLength() < 1e-8) {
                 return false;
             }
-            dw1.L = true;
-            dw2.L = true;
+            dw1.Active = true;
+            dw2.Active = true;
             Vector2 pt = new Vector2();
             if (dw1.IntersectLine((Line2)dw2, pt) != Line2.IntersectLineResult.Parallel) {
-                dw1.XL = dw2.OL = pt.x;
-                dw1.IL = dw2.NL = pt.y;
+                dw1.EndX = dw2.StartX = pt.x;
+                dw1.EndY = dw2.StartY = pt.y;
 
                 double dA = dGetAngle(dw1, dw2);
                 double dW = GetRadius(dR, dA);
@@ -982,15 +982,15 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal static bool ckMDL(WalkingLineSegmentList MDLList) {
             int n = MDLList.Count;
             for (int i = 0; i < n; i++) {
-                if (MDLList[i].YL() < 1e-8) {
+                if (MDLList[i].GetLength() < 1e-8) {
                     return true;
                 }
                 for (int j = i + 1; j < n; j++) {
                     if (i != j) {
-                        if (MDLList[j].YL() < 1e-8) {
+                        if (MDLList[j].GetLength() < 1e-8) {
                             return true;
                         }
-                        if (WalkingLineSegment.YL(MDLList[i], MDLList[j])) {
+                        if (WalkingLineSegment.Crosses(MDLList[i], MDLList[j])) {
                             return true;
                         }
                     }
@@ -1519,10 +1519,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
 
         // Radius des Bogens, der beide Linien an ihren Enden tangiert
         internal static double GetTangentRadius(WalkingLineSegment line1, WalkingLineSegment line2) {
-            if (line1.YL() < 1e-8) {
+            if (line1.GetLength() < 1e-8) {
                 return 0.0;
             }
-            if (line2.YL() < 1e-8) {
+            if (line2.GetLength() < 1e-8) {
                 return 0.0;
             }
             double dx = 0.0;
@@ -1532,25 +1532,25 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             double dRadius = 0.0;
             WalkingLineSegment normal1 = new WalkingLineSegment();
             WalkingLineSegment normal2 = new WalkingLineSegment();
-            normal1.OL = line1.XL;
-            normal1.NL = line1.IL;
-            dx = (line1.XL - line1.OL) / line1.Length;
-            dy = (line1.IL - line1.NL) / line1.Length;
-            normal1.XL = normal1.OL - 100.0 * dy;
-            normal1.IL = normal1.NL + 100.0 * dx;
-            normal2.OL = line2.OL;
-            normal2.NL = line2.NL;
-            dx = (line2.XL - line2.OL) / line2.YL();
-            dy = (line2.IL - line2.NL) / line2.YL();
-            normal2.XL = normal2.OL - 100.0 * dy;
-            normal2.IL = normal2.NL + 100.0 * dx;
+            normal1.StartX = line1.EndX;
+            normal1.StartY = line1.EndY;
+            dx = (line1.EndX - line1.StartX) / line1.Length;
+            dy = (line1.EndY - line1.StartY) / line1.Length;
+            normal1.EndX = normal1.StartX - 100.0 * dy;
+            normal1.EndY = normal1.StartY + 100.0 * dx;
+            normal2.StartX = line2.StartX;
+            normal2.StartY = line2.StartY;
+            dx = (line2.EndX - line2.StartX) / line2.GetLength();
+            dy = (line2.EndY - line2.StartY) / line2.GetLength();
+            normal2.EndX = normal2.StartX - 100.0 * dy;
+            normal2.EndY = normal2.StartY + 100.0 * dx;
             Vector2 pCut = new Vector2();
             if (normal1.IntersectLine((Line2)normal2, pCut) != Line2.IntersectLineResult.Parallel) {
-                dDelX = normal1.OL - pCut.x;
-                dDelY = normal1.NL - pCut.y;
+                dDelX = normal1.StartX - pCut.x;
+                dDelY = normal1.StartY - pCut.y;
                 double dDist1 = Util.Sqrt(dDelX * dDelX + dDelY * dDelY);
-                dDelX = normal2.OL - pCut.x;
-                dDelY = normal2.NL - pCut.y;
+                dDelX = normal2.StartX - pCut.x;
+                dDelY = normal2.StartY - pCut.y;
                 double dDist2 = Util.Sqrt(dDelX * dDelX + dDelY * dDelY);
                 if (Util.Abs(dDist1 - dDist2) > 1e-8) {
                     return 0.0;

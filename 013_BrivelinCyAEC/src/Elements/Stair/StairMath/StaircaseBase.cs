@@ -1509,7 +1509,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					}
 					for (int l = 0; l < joints.Count - 1; l++)
 					{
-						if (joints[l].L && joints[l + 1].L)
+						if (joints[l].Active && joints[l + 1].Active)
 						{
 							if (curve.M(index, joints[l], joints[l + 1]))
 							{
@@ -1520,11 +1520,11 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						{
 							A.WalkingLineSegment first = new A.WalkingLineSegment(segments[l]);
 							A.WalkingLineSegment second = new A.WalkingLineSegment(segments[l + 1]);
-							if (joints[l].L)
+							if (joints[l].Active)
 							{
 								first = new A.WalkingLineSegment(joints[l]);
 							}
-							if (joints[l + 1].L)
+							if (joints[l + 1].Active)
 							{
 								second = new A.WalkingLineSegment(joints[l + 1]);
 							}
