@@ -99,14 +99,14 @@ namespace Brivelin.CyAEC.Elements.Wall
                         Elements.BaseWall baseWall2 = (Elements.BaseWall)baseObjectCollList2[0];
                         IntersectionLocation intersectionLocation2 = L(baseWall2, wall);
 
-                        if (VL(baseWall2, intersectionLocation2, wall, intersectionLocation))
+                        if (IntersectEndWithMiddle(baseWall2, intersectionLocation2, wall, intersectionLocation))
                         {
                             // Intersect
 
                             wall.BuildEdgesFromSegments(false);
                             baseWall2.BuildEdgesFromSegments(false);
                         }
-                        else if (FL(baseWall2, intersectionLocation2, wall, intersectionLocation))
+                        else if (IntersectCrossingWalls(baseWall2, intersectionLocation2, wall, intersectionLocation))
                         {
                             // Intersect
 
@@ -168,7 +168,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
             if (null != baseWall3)
             {
-                if (VL(wall, intersectionLocation, baseWall3, IntersectionLocation.Between))
+                if (IntersectEndWithMiddle(wall, intersectionLocation, baseWall3, IntersectionLocation.Between))
                 {
                     wall.BuildEdgesFromSegments(false);
                     baseWall3.BuildEdgesFromSegments(false);

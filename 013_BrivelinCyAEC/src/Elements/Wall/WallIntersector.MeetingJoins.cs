@@ -506,7 +506,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
         /// <summary>
         /// Joins wall with every wall in the list and then drops the parts of wall's sides that are
-        /// covered by them. The caller's list is changed: room-dividing walls that FL matches in a
+        /// covered by them. The caller's list is changed: room-dividing walls that IntersectCrossingWalls matches in a
         /// crossing are removed from it first.
         /// </summary>
         private static void H(BaseWall wall, BaseObjectCollList walls)
@@ -519,7 +519,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     {
                         if (wall is DivideRoomWall || other is DivideRoomWall)
                         {
-                            if (FL(wall, IntersectionLocation.Between, other, IntersectionLocation.Between))
+                            if (IntersectCrossingWalls(wall, IntersectionLocation.Between, other, IntersectionLocation.Between))
                             {
                                 removed.Add(other);
                             }

@@ -92,8 +92,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 		#region Joins
 		private static bool OL(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return Intersect(wall, location, other, otherLocation); }
 		private static bool NL(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return Intersect(wall, location, other, otherLocation); }
-		private static bool IntersectBothWallBetweenLocation(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return FL(wall, location, other, otherLocation); }
-		private static bool Intersect_OneEndByOneBetween(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return VL(wall, location, other, otherLocation); }
+		private static bool IntersectBothWallBetweenLocation(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return IntersectCrossingWalls(wall, location, other, otherLocation); }
+		private static bool Intersect_OneEndByOneBetween(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return IntersectEndWithMiddle(wall, location, other, otherLocation); }
 		private static bool EL(BaseWall wall, IntersectionLocation location, BaseWall divideWall, IntersectionLocation divideLocation) { return Intersect_WallByDivideRoomWall(wall, location, divideWall, divideLocation); }
 		private static bool Intersect_DivideRoomWall(BaseWall divideWall, IntersectionLocation divideLocation, BaseWall wall, IntersectionLocation location) { return Intersect_WallByDivideRoomWall(wall, location, divideWall, divideLocation); }
 		private static bool ZB(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return IntersectDivideWallsCrossing(wall, location, other, otherLocation); }

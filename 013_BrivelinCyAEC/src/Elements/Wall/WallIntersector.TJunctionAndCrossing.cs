@@ -9,9 +9,9 @@ namespace Brivelin.CyAEC.Elements.Wall
     /// <summary>
     /// Joins a wall whose beginning or end touches the middle of another wall (a T junction).
     /// Returns false unless exactly the other wall is hit Between; crossings of two middles go to
-    /// FL instead.
+    /// IntersectCrossingWalls instead.
     /// </summary>
-    private static bool VL(BaseWall wall, IntersectionLocation wallLocation, BaseWall otherWall, IntersectionLocation otherLocation)
+    private static bool IntersectEndWithMiddle(BaseWall wall, IntersectionLocation wallLocation, BaseWall otherWall, IntersectionLocation otherLocation)
     {
       if (otherLocation != IntersectionLocation.Between)
         return false;
@@ -48,9 +48,9 @@ namespace Brivelin.CyAEC.Elements.Wall
           miter4 = WallIntersector.M(otherWall, 2, (Line2) miter, ref v2, false);
           miter5 = WallIntersector.M(otherWall, 2, (Line2) miter1, ref v3, true);
           // When every face of this wall reaches both faces of the other wall, the walls cross
-          // fully, so the four-way split in FL is used instead of a T join.
+          // fully, so the four-way split in IntersectCrossingWalls is used instead of a T join.
           if (miter2 != null && miter3 != null && miter4 != null && miter5 != null)
-            return WallIntersector.FL(wall, wallLocation, otherWall, otherLocation);
+            return WallIntersector.IntersectCrossingWalls(wall, wallLocation, otherWall, otherLocation);
           // Both hits lie on side 0 and side 2 of the other wall. The hits farther from miter.p1
           // are used, which picks the far face of the other wall for the join.
           if (miter2 != null && miter4 != null)
@@ -210,7 +210,7 @@ namespace Brivelin.CyAEC.Elements.Wall
           miter4 = WallIntersector.M(otherWall, 2, (Line2) miter1, ref v2, false);
           miter5 = WallIntersector.M(otherWall, 2, (Line2) miter, ref v3, true);
           if (miter2 != null && miter3 != null && miter4 != null && miter5 != null)
-            return WallIntersector.FL(wall, wallLocation, otherWall, otherLocation);
+            return WallIntersector.IntersectCrossingWalls(wall, wallLocation, otherWall, otherLocation);
           if (miter2 != null && miter4 != null)
           {
             wall.WallSides[1].Segments.Clear();
@@ -356,7 +356,7 @@ namespace Brivelin.CyAEC.Elements.Wall
     /// four side faces is split at the crossing and relinked to the other wall's faces, and then
     /// both outlines are rebuilt.
     /// </summary>
-    private static bool FL(BaseWall wall, IntersectionLocation wallLocation, BaseWall otherWall, IntersectionLocation otherLocation)
+    private static bool IntersectCrossingWalls(BaseWall wall, IntersectionLocation wallLocation, BaseWall otherWall, IntersectionLocation otherLocation)
     {
       if (wallLocation != IntersectionLocation.Between && otherLocation != IntersectionLocation.Between)
         return false;

@@ -1083,10 +1083,10 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
                 return false;
             }
-            // When either wall is met partway along (Between), FL's result is returned.
+            // When either wall is met partway along (Between), IntersectCrossingWalls's result is returned.
             if (l1 == IntersectionLocation.Between || l2 == IntersectionLocation.Between)
             {
-                return FL(w1, l1, w2, l2);
+                return IntersectCrossingWalls(w1, l1, w2, l2);
             }
             else
             {
