@@ -191,7 +191,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 {
                     if (baseWall != baseWall4)
                     {
-                        if (BB(baseWall, baseWall4))
+                        if (AreFixedToEachOther(baseWall, baseWall4))
                         {
                             flag6 = true;
                             break;
@@ -245,7 +245,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                 // Walls with the same segments are not joined with each other, so the step only
                 // moves on to the next wall.
-                if (!BB(baseWall5, baseWall6))
+                if (!AreFixedToEachOther(baseWall5, baseWall6))
                 {
                     if (flag6)
                     {
@@ -312,7 +312,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                             }
                         }
                     }
-                    else if (!LB(baseWall5, baseWall6, intersectionLocation3, intersectionLocation4, true, false))
+                    else if (!JoinMeetingWalls(baseWall5, baseWall6, intersectionLocation3, intersectionLocation4, true, false))
                     {
                         break;
                     }
@@ -441,7 +441,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 Elements.BaseWall baseWall2 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid((arrayList[0] as IntersectionWall).WallGuid) as Elements.BaseWall;
 
                 // Walls with the same segments, or a link whose wall is gone, need no trimming.
-                if (null == baseWall2 || BB(baseWall, baseWall2))
+                if (null == baseWall2 || AreFixedToEachOther(baseWall, baseWall2))
                 {
                     // no need to adjust if two wall have same segments
                     return;

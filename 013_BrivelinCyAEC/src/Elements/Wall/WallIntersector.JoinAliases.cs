@@ -39,7 +39,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 		private static bool ApplyWallDividing(BaseWall wall, BaseWall other, BaseObjectCollList walls) { return wall is DivideRoomWall || other is DivideRoomWall; }
 
 		private static bool IntersectionWithFixed(BaseWall wall, BaseWall other) { return wall.FixedIntersectedWallBeginning == other || wall.FixedIntersectedWallEnd == other; }
-		private static bool isBuildObjComp(BaseWall wall, IntersectionLocation location, BaseObjectCollList walls) { return abq(wall, location, walls); }
+		private static bool isBuildObjComp(BaseWall wall, IntersectionLocation location, BaseObjectCollList walls) { return HasIntersectionOutsideList(wall, location, walls); }
 
 		/// <summary>True when a segment of the long side runs on into another wall's outline.</summary>
 		private static bool GetBlockNeighborIntersection(BaseWall wall, int side)

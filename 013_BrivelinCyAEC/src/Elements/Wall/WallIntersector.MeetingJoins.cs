@@ -15,7 +15,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// the side segments are edited anyway. Returns false when no segment pair could be found
         /// or the chosen segments are too short to give a direction.
         /// </summary>
-        private static bool LB(BaseWall wall, BaseWall other, IntersectionLocation wallLocation, IntersectionLocation otherLocation, bool apply, bool handleBetween)
+        private static bool JoinMeetingWalls(BaseWall wall, BaseWall other, IntersectionLocation wallLocation, IntersectionLocation otherLocation, bool apply, bool handleBetween)
         {
             WallSegment wallLine = null;
             WallSegment otherLine = null;
@@ -469,7 +469,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     break;
                 }
                 nextLocation = L(next, current);
-                if (LB(current, next, currentLocation, nextLocation, true, false))
+                if (JoinMeetingWalls(current, next, currentLocation, nextLocation, true, false))
                 {
                     current.BuildEdgesFromSegments(false);
                     next.BuildEdgesFromSegments(false);
@@ -841,7 +841,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// True when wall has a recorded intersection at location with a wall that is not in the
         /// list.
         /// </summary>
-        private static bool abq(BaseWall wall, IntersectionLocation location, BaseObjectCollList walls)
+        private static bool HasIntersectionOutsideList(BaseWall wall, IntersectionLocation location, BaseObjectCollList walls)
         {
             {
                 foreach (IntersectionWall intersectionWall in wall.intersectedWalls)
@@ -863,7 +863,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// True only when each wall has the other fixed at one of its ends. A fix on one side alone
         /// gives false.
         /// </summary>
-        private static bool BB(BaseWall wall, BaseWall other)
+        private static bool AreFixedToEachOther(BaseWall wall, BaseWall other)
         {
             bool wallFixed = false;
             bool otherFixed = false;
