@@ -44,11 +44,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 				{
 					// Removes the first wall that meets both baseC and another listed wall, then
 					// stops. At most one wall is dropped by this pass.
-					if (WallIntersector.IL(baseC, current2))
+					if (WallIntersector.OutlinesMeet(baseC, current2))
 					{
 						foreach (BaseWall current3 in baseL)
 						{
-							if (current2 != current3 && WallIntersector.IL(current2, current3))
+							if (current2 != current3 && WallIntersector.OutlinesMeet(current2, current3))
 							{
 								baseObjectCollList.Add(current2);
 								flag = false;

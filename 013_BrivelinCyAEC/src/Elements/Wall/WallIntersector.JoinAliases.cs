@@ -27,7 +27,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 		}
 
 		/// <summary>True when the two outlines meet at all.</summary>
-		internal static bool IL(BaseWall wall, BaseWall other)
+		internal static bool OutlinesMeet(BaseWall wall, BaseWall other)
 		{
 			return Intersection2.RelationTwoPolygons(wall.TopViewEdgesIntersected, other.TopViewEdgesIntersected) != Intersection2.PolyRelationType.None;
 		}
