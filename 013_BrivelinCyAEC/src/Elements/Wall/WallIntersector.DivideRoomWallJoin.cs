@@ -21,7 +21,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// DivideRoomWall, when the pivot lies on no matching edge of P, or when a needed segment
         /// is missing.
         /// </summary>
-        private static bool ML(BaseWall L, IntersectionLocation M, BaseWall P, IntersectionLocation T)
+        private static bool JoinDivideRoomWallEnd(BaseWall L, IntersectionLocation M, BaseWall P, IntersectionLocation T)
         {
             // Two room-dividing walls are never joined to each other here, so that pair is
             // rejected before any segment is touched.
