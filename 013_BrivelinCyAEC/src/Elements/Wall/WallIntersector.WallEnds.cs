@@ -1090,8 +1090,8 @@ namespace Brivelin.CyAEC.Elements.Wall
             }
             else
             {
-                // Both walls meet at an end. The result is always true here once H has run.
-                H(w1, l1, w2, l2);
+                // Both walls meet at an end. The result is always true here once IntersectNonParallelEnds has run.
+                IntersectNonParallelEnds(w1, l1, w2, l2);
                 return true;
             }
         }

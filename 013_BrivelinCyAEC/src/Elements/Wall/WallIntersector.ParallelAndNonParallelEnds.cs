@@ -9,9 +9,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 		/// Returns true only when the two walls are parallel (same or opposite direction within the
 		/// tolerance WallIntersector.hq) and every containment check on the meeting corners passes;
 		/// in that case the matching side segments have been reshaped and relinked. Returns false
-		/// without changing anything when any check fails, so callers can fall back to H.
+		/// without changing anything when any check fails, so callers can fall back to IntersectNonParallelEnds.
 		/// </summary>
-		private static bool PL(BaseWall firstWall, IntersectionLocation firstLocation, BaseWall secondWall, IntersectionLocation secondLocation)
+		private static bool IntersectParallelEnds(BaseWall firstWall, IntersectionLocation firstLocation, BaseWall secondWall, IntersectionLocation secondLocation)
 		{
 			// Opposite directions are accepted as parallel too, because walls that meet at their
 			// ends may have been drawn in opposite senses. Dropping the Inverted() test would
@@ -362,7 +362,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 		/// end-face sides that now lie inside the joint are emptied. Locations other than Beginning
 		/// and End leave both walls unchanged.
 		/// </summary>
-		private static void H(BaseWall firstWall, IntersectionLocation firstLocation, BaseWall secondWall, IntersectionLocation secondLocation)
+		private static void IntersectNonParallelEnds(BaseWall firstWall, IntersectionLocation firstLocation, BaseWall secondWall, IntersectionLocation secondLocation)
 		{
 			WallSegment firstSide1 = null;
 			WallSegment firstSide0 = null;
