@@ -19,7 +19,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// the end cap. The method returns true once a case has linked its two pairs of segments,
         /// and false when no case fits, so the caller can try the next handler.
         /// </summary>
-        private static bool WallIntersector_L(BaseWall w1, IntersectionLocation loc1st, BaseWall w2, IntersectionLocation loc2nd)
+        private static bool JoinEndsOnOneLine(BaseWall w1, IntersectionLocation loc1st, BaseWall w2, IntersectionLocation loc2nd)
         {
             WallSegment seg1st = null;
             WallSegment seg2nd = null;
@@ -227,10 +227,10 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// <summary>
         /// Joins two parallel walls whose ends meet but whose thicknesses differ, so that one
         /// wall's cap sits inside or along the other wall's cap. The method returns false at once
-        /// for equal thickness, because equal-thickness joins are left to WallIntersector_L and
-        /// WallIntersector_K. It mutates the cap sides of both walls before linking them.
+        /// for equal thickness, because equal-thickness joins are left to JoinEndsOnOneLine and
+        /// JoinSideBySideOverlap. It mutates the cap sides of both walls before linking them.
         /// </summary>
-        private static bool WallIntersector_D(BaseWall w1, IntersectionLocation loc1st, BaseWall w2, IntersectionLocation loc2nd)
+        private static bool JoinEndsOfDifferentThickness(BaseWall w1, IntersectionLocation loc1st, BaseWall w2, IntersectionLocation loc2nd)
         {
             // A near-equality test is used rather than ==, so thicknesses that differ only by
             // rounding still count as equal and are rejected here.
@@ -479,7 +479,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// Handles parallel walls whose ends overlap so that exactly one of w1's cap corners lies
         /// inside w2's outline. The corner that falls inside decides which pair of sides is joined.
         /// </summary>
-        private static bool WallIntersector_W(BaseWall w1, IntersectionLocation loc1st, BaseWall w2, IntersectionLocation loc2nd)
+        private static bool JoinEndsWithOneCornerInside(BaseWall w1, IntersectionLocation loc1st, BaseWall w2, IntersectionLocation loc2nd)
         {
             WallSegment seg1st = null;
             WallSegment seg2nd = null;
@@ -655,9 +655,9 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// <summary>
         /// Joins two parallel walls of equal thickness that lie side by side and overlap, so that
         /// each wall's cap corners sit on the other wall's long sides. It returns false at once
-        /// when the thicknesses differ, leaving those pairs to WallIntersector_D.
+        /// when the thicknesses differ, leaving those pairs to JoinEndsOfDifferentThickness.
         /// </summary>
-        private static bool WallIntersector_K(BaseWall w1, IntersectionLocation loc1st, BaseWall w2, IntersectionLocation loc2nd)
+        private static bool JoinSideBySideOverlap(BaseWall w1, IntersectionLocation loc1st, BaseWall w2, IntersectionLocation loc2nd)
         {
             if (!Util.NearEqual(w1.Thickness, w2.Thickness))
             {
@@ -830,7 +830,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// that wall's cap corner lies back on the first wall's same long side. This is the
         /// corner-to-side case. The caps themselves are not cleared.
         /// </summary>
-        private static bool WallIntersector_C(BaseWall w1, IntersectionLocation loc1st, BaseWall w2, IntersectionLocation loc2nd)
+        private static bool JoinCornerToSide(BaseWall w1, IntersectionLocation loc1st, BaseWall w2, IntersectionLocation loc2nd)
         {
             WallSegment seg1st = null;
             WallSegment seg2nd = null;
@@ -1008,54 +1008,54 @@ namespace Brivelin.CyAEC.Elements.Wall
             }
 
             // The WallIntersector handlers are also run in both orders for the same reason.
-            // WallIntersector_D and WallIntersector_K split the pairs between them by thickness,
+            // JoinEndsOfDifferentThickness and JoinSideBySideOverlap split the pairs between them by thickness,
             // so for any pair at most one of them can succeed.
-            if (WallIntersector_L(w1, l1, w2, l2))
+            if (JoinEndsOnOneLine(w1, l1, w2, l2))
             {
                 return true;
             }
 
-            if (WallIntersector_L(w2, l2, w1, l1))
+            if (JoinEndsOnOneLine(w2, l2, w1, l1))
             {
                 return true;
             }
 
-            if (WallIntersector_D(w1, l1, w2, l2))
+            if (JoinEndsOfDifferentThickness(w1, l1, w2, l2))
             {
                 return true;
             }
 
-            if (WallIntersector_D(w2, l2, w1, l1))
+            if (JoinEndsOfDifferentThickness(w2, l2, w1, l1))
             {
                 return true;
             }
 
-            if (WallIntersector_W(w1, l1, w2, l2))
+            if (JoinEndsWithOneCornerInside(w1, l1, w2, l2))
             {
                 return true;
             }
 
-            if (WallIntersector_W(w2, l2, w1, l1))
+            if (JoinEndsWithOneCornerInside(w2, l2, w1, l1))
             {
                 return true;
             }
 
-            if (WallIntersector_K(w1, l1, w2, l2))
+            if (JoinSideBySideOverlap(w1, l1, w2, l2))
             {
                 return true;
             }
 
-            if (WallIntersector_K(w2, l2, w1, l1))
+            if (JoinSideBySideOverlap(w2, l2, w1, l1))
             {
                 return true;
             }
 
-            if (WallIntersector_C(w1, l1, w2, l2))
+            if (JoinCornerToSide(w1, l1, w2, l2))
             {
                 return true;
             }
 
-            if (WallIntersector_C(w2, l2, w1, l1))
+            if (JoinCornerToSide(w2, l2, w1, l1))
             {
                 return true;
             }
