@@ -552,7 +552,7 @@ namespace Brivelin.CyAEC.Elements
 		/// <summary>
 		/// Before the dormer's sections go to the roof engine: its three sections are made if missing.
 		/// </summary>
-		internal void NL()
+		internal void CheckSections()
 		{
 			DormerProperties.CheckSections();
 		}

@@ -339,7 +339,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 				if (section.mTheDormers != null)
 					foreach(BaseDormer dormer in section.mTheDormers)
 					{
-						dormer.NL();
+						dormer.CheckSections();
 						dormer.CopyValuesToGarmeZo( newSection, destination, ids++ );
 					}
 			}
