@@ -844,7 +844,7 @@ namespace Brivelin.CyAEC.Elements.Roof
         /// <summary>
         /// Points the purlins back at this crease (after loading or copying).
         /// </summary>
-        internal void XL()
+        internal void ReconnectPurlins()
         {
             foreach (TemplatePurlin purlin in mPurlins)
                 purlin.ParentCrease = this;
@@ -879,7 +879,7 @@ namespace Brivelin.CyAEC.Elements.Roof
             target.mRafter = source.mRafter.Clone() as RafterProperties;
             target.mCornice = source.mCornice.Clone() as PrincipalCorniceProperties;
             target.mPurlins = source.mPurlins.Clone() as TemplatePurlinCollection;
-            target.XL();
+            target.ReconnectPurlins();
         }
 
         /// <summary>

@@ -556,7 +556,7 @@ namespace Brivelin.CyAEC.Elements.Roof
             jampPurlProps.ParentCrease = jampSillProps.ParentCrease = this.RoofCreases[0];
             foreach (RoofCrease crease in this.RoofCreases)
             {
-                crease.XL();
+                crease.ReconnectPurlins();
                 crease.ParentSection = this;
                 crease.OnReconstructReferences();
             }
