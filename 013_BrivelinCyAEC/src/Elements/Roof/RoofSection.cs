@@ -600,7 +600,7 @@ namespace Brivelin.CyAEC.Elements.Roof
         /// <summary>
         /// Moves only the reference edge; the creases are not transformed here.
         /// </summary>
-        internal void YL(Matrix34 matrix)
+        internal void TransformReferenceEdge(Matrix34 matrix)
         {
             mRefLine.p1 = matrix.MultPoint(mRefLine.p1);
             mRefLine.p2 = matrix.MultPoint(mRefLine.p2);
