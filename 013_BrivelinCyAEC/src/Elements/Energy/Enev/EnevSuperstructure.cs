@@ -304,7 +304,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
 							el.CopyValuesFrom(this.SectionList[0].LayerList[0]);
 							el.Thickness = thickness;
 							if (Math.Abs(thickness) > 1e-07)
-									el.Material.Lambda = YL(thickness);
+									el.Material.Lambda = LambdaForThickness(thickness);
 							el.Material.MatName = ess.name;
 							essl.LayerList.Add(el);
 
@@ -321,7 +321,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
 							return false;
 					}
 			}
-			private double YL(double L)
+			private double LambdaForThickness(double thickness)
 			{
 					try
 					{
@@ -335,7 +335,7 @@ namespace Brivelin.CyAEC.Elements.Energy.Enev
 							double denominator = 1 / UWert - rseValue - RsiValue;
 							if (!(denominator > 0) || double.IsInfinity(denominator))
 									return 10000.0;
-							return (L / denominator);
+							return (thickness / denominator);
 					}
 					catch
 					{
