@@ -914,7 +914,7 @@ namespace Brivelin.CyAEC.Elements
                 // its axis can be computed.
                 if (DormerProperties.SecLeft.WallInfo.Create)
                 {
-                    Line3 line = DormerProperties.Shaping.T(bPlane);
+                    Line3 line = DormerProperties.Shaping.GetLeftWallLine(bPlane);
                     if (line != null)
                     {
                         CreateWall(foil, line, DormerProperties.SecLeft, WallLocation.Left, insert);
@@ -923,7 +923,7 @@ namespace Brivelin.CyAEC.Elements
 
                 if (DormerProperties.SecRight.WallInfo.Create)
                 {
-                    Line3 line = DormerProperties.Shaping.U(bPlane);
+                    Line3 line = DormerProperties.Shaping.GetRightWallLine(bPlane);
                     if (line != null)
                     {
                         CreateWall(foil, line, DormerProperties.SecRight, WallLocation.Right, insert);
@@ -932,7 +932,7 @@ namespace Brivelin.CyAEC.Elements
 
                 if (DormerProperties.SecFront.WallInfo.Create)
                 {
-                    Line3 line = DormerProperties.Shaping.H(bPlane);
+                    Line3 line = DormerProperties.Shaping.GetFrontWallLine(bPlane);
                     if (line != null)
                         CreateWall(foil, line, DormerProperties.SecFront, WallLocation.Front, insert);
                 }
@@ -1105,11 +1105,11 @@ namespace Brivelin.CyAEC.Elements
 								// shaping against the back plane; any other section uses its
 								// reference edge.
 								if (DormerProperties.SecLeft.Equals(sec))
-									l = DormerProperties.Shaping.T(backPlane);
+									l = DormerProperties.Shaping.GetLeftWallLine(backPlane);
 								else if (DormerProperties.SecRight.Equals(sec))
-									l = DormerProperties.Shaping.U(backPlane);
+									l = DormerProperties.Shaping.GetRightWallLine(backPlane);
 								else if (DormerProperties.SecFront.Equals(sec))
-									l = DormerProperties.Shaping.H(backPlane);
+									l = DormerProperties.Shaping.GetFrontWallLine(backPlane);
 								else
 									l = sec.ReferenceEdge;
 
@@ -1193,11 +1193,11 @@ namespace Brivelin.CyAEC.Elements
             PlanePN bPlane = GetBackPlane();
             if (bPlane != null)
             {
-                Line3 lT = p.Shaping.T(bPlane);
+                Line3 lT = p.Shaping.GetLeftWallLine(bPlane);
                 if (lT != null)
                     lines.Add( new Line2( lT ) );
 
-                Line3 lU = p.Shaping.U(bPlane);
+                Line3 lU = p.Shaping.GetRightWallLine(bPlane);
                 if (lU != null)
                     lines.Add( new Line2( lU ) );
             }
@@ -1301,7 +1301,7 @@ namespace Brivelin.CyAEC.Elements
 			try
 			{
 				DormerBaseProperties	dormerProps = this.DormerProperties;
-				dormerProps.Shaping.W( parentSection, destination, dormerIndex );
+				dormerProps.Shaping.AddSectionsToStyle( parentSection, destination, dormerIndex );
 
 				if (dormerProps.EavesBreak)
 				{

@@ -103,22 +103,22 @@ namespace Brivelin.CyAEC.Elements.Roof
 		/// <summary>
 		/// Axis of the left wall cut by the back plane; null when the dormer has none.
 		/// </summary>
-		internal abstract Line3 T(PlanePN backPlane);
+		internal abstract Line3 GetLeftWallLine(PlanePN backPlane);
 
 		/// <summary>
 		/// Axis of the right wall cut by the back plane; null when the dormer has none.
 		/// </summary>
-		internal abstract Line3 U(PlanePN backPlane);
+		internal abstract Line3 GetRightWallLine(PlanePN backPlane);
 
 		/// <summary>
 		/// Axis of the front wall cut by the back plane; null when the dormer has none.
 		/// </summary>
-		internal abstract Line3 H(PlanePN backPlane);
+		internal abstract Line3 GetFrontWallLine(PlanePN backPlane);
 
 		/// <summary>
 		/// Adds the dormer's sections to the roof style, as dormer dormerIndex of the main roof section.
 		/// </summary>
-		internal abstract void W(GarmeZoSection parentSection, GarmeZoStyle destination, int dormerIndex);
+		internal abstract void AddSectionsToStyle(GarmeZoSection parentSection, GarmeZoStyle destination, int dormerIndex);
 
 		#endregion
 	}

@@ -19,10 +19,10 @@ namespace Brivelin.CyAEC.Elements.Roof
 			SetWingType(eCreaseTyp.WingTrapezoidal);
 		}
 
-		internal override Line3 T(PlanePN backPlane) { return LeftWallLine(backPlane); }
-		internal override Line3 U(PlanePN backPlane) { return RightWallLine(backPlane); }
-		internal override Line3 H(PlanePN backPlane) { return FrontWallLine(backPlane); }
-		internal override void W(GarmeZoSection parentSection, GarmeZoStyle destination, int dormerIndex)
+		internal override Line3 GetLeftWallLine(PlanePN backPlane) { return LeftWallLine(backPlane); }
+		internal override Line3 GetRightWallLine(PlanePN backPlane) { return RightWallLine(backPlane); }
+		internal override Line3 GetFrontWallLine(PlanePN backPlane) { return FrontWallLine(backPlane); }
+		internal override void AddSectionsToStyle(GarmeZoSection parentSection, GarmeZoStyle destination, int dormerIndex)
 		{
 			AddSections(parentSection, destination, dormerIndex);
 		}
