@@ -147,9 +147,9 @@ namespace Brivelin.CyAEC.Collections
     /// Read-only view sharing the same Data as the list it wraps, so changes made through the
     /// original list show through this view. Every mutating override throws NotSupportedException.
     /// </summary>
-    private sealed class WM : AECMaterialList
+    private sealed class ReadOnlyList : AECMaterialList
     {
-      public WM(AECMaterialList.Data data)
+      public ReadOnlyList(AECMaterialList.Data data)
       : base(data)
       {}
 
@@ -225,7 +225,7 @@ namespace Brivelin.CyAEC.Collections
       {
         // The clone is a new read-only view over a separate copy of the items, so it no longer
         // follows changes to the original list.
-        return new AECMaterialList.WM(((AECMaterialList)base.Clone())._data);
+        return new AECMaterialList.ReadOnlyList(((AECMaterialList)base.Clone())._data);
       }
       public override void Insert(int index, IAECMaterial value)
       {
@@ -645,7 +645,7 @@ namespace Brivelin.CyAEC.Collections
       if (collection == null)
         throw new BaseArgumentNullException("collection");
 
-      return new AECMaterialList.WM(collection._data);
+      return new AECMaterialList.ReadOnlyList(collection._data);
     }
 
     public void Remove(IAECMaterial value)
