@@ -35,7 +35,7 @@ namespace Brivelin.CyAEC.Collections
 		}
 
 		/// <summary>
-		/// Shared by every constructor and by GM. Data is passed in so that a read-only view can
+		/// Shared by every constructor and by ReadOnlyList. Data is passed in so that a read-only view can
 		/// reuse the storage of another list.
 		/// </summary>
 		private BaseLayerList(BaseLayoutProperties L, Data M)
@@ -753,7 +753,7 @@ namespace Brivelin.CyAEC.Collections
 			if (collection == null)
                 throw new ArgumentNullException("collection");
 			// The view is built on the collection's own Data instance, not on a copy.
-			return new GM(collection.tb, collection._data);
+			return new ReadOnlyList(collection.tb, collection._data);
 		}
 		
 		/// <summary>
@@ -1316,9 +1316,9 @@ namespace Brivelin.CyAEC.Collections
 		//! <summary>
 		//! Represents the read-only collection of layers.
 		//! </summary>
-		private sealed class GM : BaseLayerList
+		private sealed class ReadOnlyList : BaseLayerList
 		{
-			public GM(BaseLayoutProperties lyt, Data data) : 
+			public ReadOnlyList(BaseLayoutProperties lyt, Data data) : 
 			base(lyt, data)
 			{
 			}
@@ -1400,7 +1400,7 @@ namespace Brivelin.CyAEC.Collections
 				BaseLayerList clone = (BaseLayerList) base.Clone();
 				// The shallow clone is wrapped again, so a clone of a read-only view is itself
 				// read-only but holds its own storage.
-				return new GM(clone.tb, clone._data);
+				return new ReadOnlyList(clone.tb, clone._data);
 			}
 
 			public override void Insert(int index, BaseLayer value)
