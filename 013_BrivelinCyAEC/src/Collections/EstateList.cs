@@ -335,7 +335,7 @@ namespace Brivelin.CyAEC.Collections
 			EstateList collection)
 		{
 			if (collection ==null) throw new BaseArgumentNullException (Resources.ArgName_collection);
-			return new VM (collection._data);
+			return new ReadOnlyList (collection._data);
 		}
 
 		public void Remove (
@@ -608,9 +608,9 @@ namespace Brivelin.CyAEC.Collections
 		/// A read-only view that shares the same Data instance. Changes made through the original
 		/// list are therefore visible here, and enumerators over either list see the same count.
 		/// </summary>
-		private sealed class VM: EstateList
+		private sealed class ReadOnlyList: EstateList
 		{
-			public VM (
+			public ReadOnlyList (
 				Data d) 
 				: base (d)
 			{
@@ -663,7 +663,7 @@ namespace Brivelin.CyAEC.Collections
 			{
 				// Wraps a fresh copy, so the clone of a read-only view is also read-only but no
 				// longer tracks the original list.
-				return new VM (((EstateList)base.Clone())._data);
+				return new ReadOnlyList (((EstateList)base.Clone())._data);
 			}
 
 			public override void Insert (int index, BEstate value)
