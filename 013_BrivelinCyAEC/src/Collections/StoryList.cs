@@ -417,7 +417,7 @@ namespace Brivelin.CyAEC.Collections
 
 			// The view shares the same Data instance rather than a copy, so later changes made
 			// through the original list show through it.
-			return new SM(collection._data);
+			return new ReadOnlyList(collection._data);
 		}
 
 		public void Remove(BStory  value)
@@ -727,9 +727,9 @@ namespace Brivelin.CyAEC.Collections
 			}
 		}
 
-		private sealed class SM : StoryList
+		private sealed class ReadOnlyList : StoryList
 		{
-			public SM(Data list)
+			public ReadOnlyList(Data list)
 				: base(list)
 			{
 			}
@@ -804,7 +804,7 @@ namespace Brivelin.CyAEC.Collections
 			{
 				// Clones the shared data into a new, detached Data and wraps it again, so the
 				// clone stays read-only but no longer follows the source list.
-				return new SM(((StoryList) base.Clone())._data);
+				return new ReadOnlyList(((StoryList) base.Clone())._data);
 			}
 
 			public override void Insert(int index, BStory  value)
