@@ -322,7 +322,7 @@ namespace Brivelin.CyAEC.Collections
       if (collection == null)
         throw new ArgumentNullException("collection");
       // The view wraps the same Data, so it is not a snapshot and tracks the source list.
-      return new LP(collection._data);
+      return new ReadOnlyList(collection._data);
     }
 
     public void Remove(Brivelin.CyAEC.Elements.Wall.WallSegment value)

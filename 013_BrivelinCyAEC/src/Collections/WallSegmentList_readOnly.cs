@@ -9,9 +9,9 @@ namespace Brivelin.CyAEC.Collections
     /// capacity or uniqueness throws NotSupportedException, while reads pass through to the shared
     /// storage.
     /// </summary>
-    sealed class LP : WallSegmentList
+    sealed class ReadOnlyList : WallSegmentList
     {
-      public LP(Data L): base(L)
+      public ReadOnlyList(Data L): base(L)
       {
       }
 
@@ -50,7 +50,7 @@ namespace Brivelin.CyAEC.Collections
       /// read-only and no longer follows the source list.
       /// </summary>
       public override Object Clone()
-      {  return new LP(((WallSegmentList)base.Clone())._data);}
+      {  return new ReadOnlyList(((WallSegmentList)base.Clone())._data);}
       public override void Insert(Int32 index, Brivelin.CyAEC.Elements.Wall.WallSegment value)
       {  throw new NotSupportedException(Brivelin.Resources.CySys.CANNOT_MODIFY_COLLECTION);}
       public override void RemoveAt(Int32 index)
