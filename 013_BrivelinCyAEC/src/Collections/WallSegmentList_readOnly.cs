@@ -11,7 +11,7 @@ namespace Brivelin.CyAEC.Collections
     /// </summary>
     sealed class ReadOnlyList : WallSegmentList
     {
-      public ReadOnlyList(Data L): base(L)
+      public ReadOnlyList(Data data): base(data)
       {
       }
 
