@@ -35,7 +35,7 @@ namespace A
       internal bool CreateStepCurves() {
          // The step curves lie one stringboard thickness inside each border, so the treads end at
          // the inner face of the boards.
-         double litzenabAbstand = this.H - mProps.StringboardThickness;
+         double litzenabAbstand = this.mBorderDistanceLeft - mProps.StringboardThickness;
          double litzenauAbstand = this.U + mProps.StringboardThickness;
 
          // A failure throws instead of returning false, so the result is always true.

@@ -63,7 +63,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// Offset of the left border from the input polygon. It is set in CreateCurves from
 		/// StairWidth and InputMode and exposed as BorderDistanceLeft.
 		/// </summary>
-		internal double H;
+		internal double mBorderDistanceLeft;
 
 		/// <summary>
 		/// Upper bound in metres for a short walking-line element that P may merge into a
@@ -72,7 +72,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		private double mMaxShortGoing = 0.5;
 
 		/// <summary>
-		/// Offset of the right border, exposed as BorderDistanceRight. It is always H - StairWidth.
+		/// Offset of the right border, exposed as BorderDistanceRight. It is always mBorderDistanceLeft - StairWidth.
 		/// </summary>
 		internal double U;
 
@@ -1555,7 +1555,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			get
 			{
-				return H;
+				return mBorderDistanceLeft;
 			}
 		}
 
@@ -1657,7 +1657,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			try
 			{
-				H = 0.0;
+				mBorderDistanceLeft = 0.0;
 				U = 0.0;
 				double lastPointDistance = 0.0;
 				double distanceLeft = 0.0;
@@ -1672,7 +1672,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				switch (mProps.InputMode)
 				{
 				case eStairSide.Center:
-					H = width / 2.0;
+					mBorderDistanceLeft = width / 2.0;
 					lastPointDistance = 0.0;
 					U = 0.0 - width / 2.0;
 					distanceLeft = 0.0 - margin;
@@ -1680,7 +1680,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					distanceRight = 0.0 - (width - margin);
 					break;
 				case eStairSide.Right:
-					H = width;
+					mBorderDistanceLeft = width;
 					lastPointDistance = width / 2.0;
 					U = 0.0;
 					distanceLeft = 0.0 - margin;
@@ -1689,7 +1689,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					break;
 				case eStairSide.Left:
 				default:
-					H = 0.0;
+					mBorderDistanceLeft = 0.0;
 					lastPointDistance = 0.0 - width / 2.0;
 					U = 0.0 - width;
 					distanceLeft = 0.0 - margin;
@@ -1697,7 +1697,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					distanceRight = 0.0 - (width - margin);
 					break;
 				}
-				if (!CreateBorderCurve(H, out mCurveBorderLeft))
+				if (!CreateBorderCurve(mBorderDistanceLeft, out mCurveBorderLeft))
 				{
 					return false;
 				}
