@@ -36,7 +36,7 @@ namespace A
          // The step curves lie one stringboard thickness inside each border, so the treads end at
          // the inner face of the boards.
          double litzenabAbstand = this.mBorderDistanceLeft - mProps.StringboardThickness;
-         double litzenauAbstand = this.U + mProps.StringboardThickness;
+         double litzenauAbstand = this.mBorderDistanceRight + mProps.StringboardThickness;
 
          // A failure throws instead of returning false, so the result is always true.
          if (!CreateBorderCurve(litzenabAbstand, out m_stepCurveLeft)) {

@@ -74,7 +74,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// <summary>
 		/// Offset of the right border, exposed as BorderDistanceRight. It is always mBorderDistanceLeft - StairWidth.
 		/// </summary>
-		internal double U;
+		internal double mBorderDistanceRight;
 
 		internal double W;
 
@@ -1563,7 +1563,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			get
 			{
-				return U;
+				return mBorderDistanceRight;
 			}
 		}
 
@@ -1658,7 +1658,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			try
 			{
 				mBorderDistanceLeft = 0.0;
-				U = 0.0;
+				mBorderDistanceRight = 0.0;
 				double lastPointDistance = 0.0;
 				double distanceLeft = 0.0;
 				double distanceRight = 0.0;
@@ -1674,7 +1674,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				case eStairSide.Center:
 					mBorderDistanceLeft = width / 2.0;
 					lastPointDistance = 0.0;
-					U = 0.0 - width / 2.0;
+					mBorderDistanceRight = 0.0 - width / 2.0;
 					distanceLeft = 0.0 - margin;
 					distanceWalkingLine = 0.0 - width / 2.0;
 					distanceRight = 0.0 - (width - margin);
@@ -1682,7 +1682,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				case eStairSide.Right:
 					mBorderDistanceLeft = width;
 					lastPointDistance = width / 2.0;
-					U = 0.0;
+					mBorderDistanceRight = 0.0;
 					distanceLeft = 0.0 - margin;
 					distanceWalkingLine = 0.0 - width / 2.0;
 					distanceRight = 0.0 - (width - margin);
@@ -1691,7 +1691,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				default:
 					mBorderDistanceLeft = 0.0;
 					lastPointDistance = 0.0 - width / 2.0;
-					U = 0.0 - width;
+					mBorderDistanceRight = 0.0 - width;
 					distanceLeft = 0.0 - margin;
 					distanceWalkingLine = 0.0 - width / 2.0;
 					distanceRight = 0.0 - (width - margin);
@@ -1701,7 +1701,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				{
 					return false;
 				}
-				if (!CreateBorderCurve(U, out mCurveBorderRight))
+				if (!CreateBorderCurve(mBorderDistanceRight, out mCurveBorderRight))
 				{
 					return false;
 				}
