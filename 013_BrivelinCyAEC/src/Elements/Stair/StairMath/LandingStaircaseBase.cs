@@ -625,7 +625,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						// that landing's height.
 						effStart						+= landPrev.mOffsetEnd;
 						levelStart						= landPrev.mLevelZ;
-						tos.W							= effStart;
+						tos.mXOffset							= effStart;
 					}
 
 

@@ -76,7 +76,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// </summary>
 		internal double mBorderDistanceRight;
 
-		internal double W;
+		internal double mXOffset;
 
 		private StairCurve mCurveBorderLeft;
 
@@ -1571,7 +1571,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			get
 			{
-				return W;
+				return mXOffset;
 			}
 		}
 
