@@ -478,12 +478,12 @@ namespace Brivelin.CyAEC
         /// </summary>
         private static void OnBeforeRemoveObjects(object sender, Brivelin.CyCore.RemoveObjectsEventArgs e)
           {
-          // A normal removal only suspends wall and room clipping. The returned flag is kept in v
+          // A normal removal only suspends wall and room clipping. The returned flag is kept in wallAndRoomClippingDisabledBy
           // so that the after-handler re-enables clipping only if this call actually disabled it.
           if (e.Type == RemoveObjectsEventArgs.RemoveType.Default)
             {
             if (AECManager.DisableWallsAndRoomClipping())
-              AECManager.v = e;
+              AECManager.wallAndRoomClippingDisabledBy = e;
             return;
             }
           
@@ -500,9 +500,9 @@ namespace Brivelin.CyAEC
             {
             if (e.Type == RemoveObjectsEventArgs.RemoveType.Default)
               {
-              if (AECManager.v == e)
+              if (AECManager.wallAndRoomClippingDisabledBy == e)
                 {
-                AECManager.v = null;
+                AECManager.wallAndRoomClippingDisabledBy = null;
                 AECManager.EnableWallsAndRoomClipping();
                 }
               }
@@ -599,7 +599,7 @@ namespace Brivelin.CyAEC
           if (e.EventType == Brivelin.CyCore.InsertObjectsEventArgs.InsertType.Insert)
             {
             if (AECManager.DisableWallsAndRoomClipping())
-              AECManager.v = e;
+              AECManager.wallAndRoomClippingDisabledBy = e;
             return;
             }
 
@@ -616,9 +616,9 @@ namespace Brivelin.CyAEC
             {
             if (e.EventType == Brivelin.CyCore.InsertObjectsEventArgs.InsertType.Insert)
               {
-              if (AECManager.v == e)
+              if (AECManager.wallAndRoomClippingDisabledBy == e)
                 {
-                AECManager.v = null;
+                AECManager.wallAndRoomClippingDisabledBy = null;
                 AECManager.EnableWallsAndRoomClipping(e.Objects);
                 }
               }

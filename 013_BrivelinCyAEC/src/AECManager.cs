@@ -156,7 +156,7 @@ namespace Brivelin.CyAEC
         private static bool clippingWallAndRelativeElementsDebug = false;
         // the insertion or removal (its event arguments) that switched wall and room clipping off, so that its own
         // after-handler switches it on again (a text object re-inserting itself inserts inside an insertion)
-        internal static object v;
+        internal static object wallAndRoomClippingDisabledBy;
 
         internal static BaseObjectCollList collectedObjects = new BaseObjectCollList();
 
