@@ -25,7 +25,7 @@ namespace Brivelin.CyAEC.Collections
         public BaseTerrainElementList()
         {
             _data = new Data();
-            // This default matches Data.zx and the size EnsureCapacity uses for an empty array.
+            // This default matches Data.DefaultCapacity and the size EnsureCapacity uses for an empty array.
             _data.Items = new BaseTerrainElement[16];
         }
         public BaseTerrainElementList(int capacity)
@@ -561,7 +561,7 @@ namespace Brivelin.CyAEC.Collections
         private sealed class Data
         {
             [NotObfuscate]
-            public const int zx = 16;
+            public const int DefaultCapacity = 16;
             [NotObfuscate]
             public BaseTerrainElement[] Items;
             [NotObfuscate]

@@ -22,8 +22,8 @@ namespace Brivelin.CyAEC.Collections {
       }      
       public RoomList() {
          this._data=new Data();
-         // The default constructor starts with aac (16) slots.
-         this._data.Items=new BRoom[Data.aac];
+         // The default constructor starts with DefaultCapacity (16) slots.
+         this._data.Items=new BRoom[Data.DefaultCapacity];
       }      
       /// <summary>
       /// Initialize a new instance of the RoomList class that is empty and has the specified initial capacity.
@@ -31,7 +31,7 @@ namespace Brivelin.CyAEC.Collections {
       /// <param name="capacity">Capacity of the RoomList</param>
       public RoomList(int capacity) {
          // A capacity of zero is accepted here and gives a zero-length array. The first Add then
-         // grows it to aac.
+         // grows it to DefaultCapacity.
          if(capacity<0)
             throw new BaseArgumentOutOfRangeException(
             A.PP.L(56488)
@@ -498,7 +498,7 @@ namespace Brivelin.CyAEC.Collections {
       [NotObfuscateAttribute]
       sealed class Data {
          [NotObfuscateAttribute]
-         public const int aac=16;
+         public const int DefaultCapacity=16;
          [NotObfuscateAttribute]
          public BRoom[] Items;
          [NotObfuscateAttribute]
@@ -532,8 +532,8 @@ namespace Brivelin.CyAEC.Collections {
          }
          public void EnsureCapacity(int desirableCapacity) {
             // Growth doubles the current length, so 16 becomes 32, then 64. A zero-length array
-            // would double to zero, so it restarts at aac (16) instead.
-            int newCapacity=this.Items.Length==0?aac:this.Items.Length*2 /*Items.Length==0 -> Items.Length*2 = 0*/;
+            // would double to zero, so it restarts at DefaultCapacity (16) instead.
+            int newCapacity=this.Items.Length==0?DefaultCapacity:this.Items.Length*2 /*Items.Length==0 -> Items.Length*2 = 0*/;
             //Allocate more space if needed
             if(newCapacity<desirableCapacity) newCapacity=desirableCapacity;
             this.SetCapacity(newCapacity);
@@ -541,10 +541,10 @@ namespace Brivelin.CyAEC.Collections {
          public void SetCapacity(int value) {
             // Setting the same length keeps the existing array, so no copy is made.
             if(value==this.Items.Length) return; //no need to change
-            // A requested capacity of zero still allocates aac slots rather than an empty array,
+            // A requested capacity of zero still allocates DefaultCapacity slots rather than an empty array,
             // so TrimToSize on an empty list leaves 16 slots.
             if(value==0) {
-               this.Items=new BRoom[aac];
+               this.Items=new BRoom[DefaultCapacity];
             } else {
                BRoom[] L=new BRoom[value];
                // Only the first Count slots are copied. Slots past Count are kept null by Clear,
