@@ -26,7 +26,7 @@ namespace Brivelin.CyAEC.Collections
         {
             _data = new Data();
             // This default matches Data.DefaultCapacity and the size EnsureCapacity uses for an empty array.
-            _data.Items = new BaseTerrainElement[16];
+            _data.Items = new BaseTerrainElement[Data.DefaultCapacity];
         }
         public BaseTerrainElementList(int capacity)
         {
@@ -607,7 +607,7 @@ namespace Brivelin.CyAEC.Collections
                 // never less than what is needed. With 16 slots holding 10 items, adding one item
                 // gives 32 slots. Adding 40 items needs 50, which beats 32, so the array becomes
                 // 50.
-                int capacity = Items.Length == 0 ? 16 : Items.Length * 2;
+                int capacity = Items.Length == 0 ? DefaultCapacity : Items.Length * 2;
                 if (capacity < minimum)
                 {
                     capacity = minimum;
@@ -625,7 +625,7 @@ namespace Brivelin.CyAEC.Collections
                 // the array is dropped, which is harmless here because Count is 0 on this path.
                 if (capacity == 0)
                 {
-                    Items = new BaseTerrainElement[16];
+                    Items = new BaseTerrainElement[DefaultCapacity];
                     return;
                 }
                 var array = new BaseTerrainElement[capacity];
