@@ -21,7 +21,7 @@ namespace Brivelin.CyAEC.Elements
         /// it covers the joined ends (a mitre reaches past them) before it is cut to the wall outline:
         /// 2 m, as the layout intersector reaches past a wall's ends.
         /// </summary>
-        internal static readonly double L = 2.0;
+        internal static readonly double LayerStripExtension = 2.0;
 
         // Solids built for this wall by layer, outline, levels and materials: a rebuild with an
         // unchanged layer (a neighbour joined, the wall clipped again) takes a copy.

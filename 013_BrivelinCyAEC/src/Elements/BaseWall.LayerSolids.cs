@@ -330,7 +330,7 @@ namespace Brivelin.CyAEC.Elements
     }
 
     /// <summary>
-    /// Builds a strip of the layer's width on the across side of start-end, extended by L at both
+    /// Builds a strip of the layer's width on the across side of start-end, extended by LayerStripExtension at both
     /// ends along the wall. It then removes innerPoly and returns the first remaining contour.
     /// Returns null if that contour has fewer than 3 points or the clip gives nothing. start and
     /// end are copies here, so offsetting them has no effect for the caller.
@@ -347,8 +347,8 @@ namespace Brivelin.CyAEC.Elements
 
       Poly2 poly = new Poly2();
       Poly2Ex layerArea = new Poly2Ex();
-      poly.Points.Add(start.AddedToPoint(BaseWall.L, alongWall.Inverted()));
-      poly.Points.Add(end.AddedToPoint(BaseWall.L, alongWall));
+      poly.Points.Add(start.AddedToPoint(BaseWall.LayerStripExtension, alongWall.Inverted()));
+      poly.Points.Add(end.AddedToPoint(BaseWall.LayerStripExtension, alongWall));
       poly.Points.Add(poly.Points[1].AddedToPoint(LayoutProps.Layers[layerIndex].Width, across));
       poly.Points.Add(poly.Points[0].AddedToPoint(LayoutProps.Layers[layerIndex].Width, across));
       poly.Closed = true;
