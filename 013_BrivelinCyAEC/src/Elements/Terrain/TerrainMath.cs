@@ -18,7 +18,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
         /// Tolerance of the triangulation: y differences below it count as a horizontal edge, and
         /// it widens the in-circle and completion tests.
         /// </summary>
-        private const double hs= 1.0e-6;
+        private const double Tolerance= 1.0e-6;
 
         ///<summary>
         ///Standardkonstruktor
@@ -191,7 +191,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
         /// <summary>
         /// Circumcircle of the three points from the perpendicular bisectors of edges 1-2 and 2-3;
         /// b and c are their slopes, d,f and e,g the edge midpoints. Returns false with centre and
-        /// radius 0 when all three y agree within hs. Example: (0,0),(2,0),(0,2) gives centre
+        /// radius 0 when all three y agree within Tolerance. Example: (0,0),(2,0),(0,2) gives centre
         /// (1,1), radius √2.
         /// </summary>
         private static bool InCircle(double xp, double yp, double x1, double y1, double x2, double y2, double x3, double y3, out double xc, out double yc, out double radius)
@@ -199,9 +199,9 @@ namespace Brivelin.CyAEC.Elements.Terrain
             xc=0;
             yc=0;
             radius=0;
-            if(Math.Abs(y1-y2)<hs)
+            if(Math.Abs(y1-y2)<Tolerance)
             {
-                if(Math.Abs(y2-y3)<hs)
+                if(Math.Abs(y2-y3)<Tolerance)
                 {
                     return false;
                 }
@@ -209,7 +209,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             double b,c,d,e,f,g;
             // A horizontal edge has a vertical bisector, so xc is that edge's midpoint x and yc
             // comes from the other bisector.
-            if(Math.Abs(y2-y1)<hs)
+            if(Math.Abs(y2-y1)<Tolerance)
             {
                 c=-(x3-x2)/(y3-y2);
                 e=(x2+x3)/2;
@@ -218,7 +218,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
                 yc=c*(xc-e)+g;
             }
             
-            else if(Math.Abs(y3-y2)<hs)
+            else if(Math.Abs(y3-y2)<Tolerance)
             {
                 b=-(x2-x1)/(y2-y1);
                 d=(x1+x2)/2;
@@ -246,7 +246,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
             a=yp-yc;
             // The tolerance is added to the squared radius, so points on or just outside the
             // circle count as inside.
-            return(p*p+a*a)<=q+hs;
+            return(p*p+a*a)<=q+Tolerance;
         }
 
         /// <summary>
@@ -359,7 +359,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
                         // When the circumcircle lies entirely left of the current point, the
                         // triangle is marked complete and never tested again. This holds only
                         // while points arrive in ascending x, which the sort has to provide.
-                        if(bs+ht+hs<w)
+                        if(bs+ht+Tolerance<w)
                         {
                             b[f]=true;
                         }
