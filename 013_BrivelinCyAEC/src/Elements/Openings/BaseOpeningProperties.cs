@@ -561,8 +561,8 @@ namespace Brivelin.CyAEC.Elements.Openings
         }
 
         /// <summary>
-        /// Clamps rabbetDepth to the wall depth so that at least L remains on the closed side.
-        /// Inside keeps the value between L and depth. Outside keeps it between 0 and depth - L.
+        /// Clamps rabbetDepth to the wall depth so that at least MinClosedSideThickness remains on the closed side.
+        /// Inside keeps the value between MinClosedSideThickness and depth. Outside keeps it between 0 and depth - MinClosedSideThickness.
         /// For example, with depth 0.3, Outside caps at 0.299. Other rabbet types are left
         /// unchanged.
         /// </summary>
@@ -576,17 +576,17 @@ namespace Brivelin.CyAEC.Elements.Openings
                     if (rabbetDepth > depth)
                         rabbetDepth = depth;
 
-                    // The lower bound is checked last, so if depth is below L, Inside ends at L,
+                    // The lower bound is checked last, so if depth is below MinClosedSideThickness, Inside ends at MinClosedSideThickness,
                     // which is greater than depth.
-                    if (rabbetDepth < L)
-                        rabbetDepth = L;
+                    if (rabbetDepth < MinClosedSideThickness)
+                        rabbetDepth = MinClosedSideThickness;
 
                     break;
                 case RabbetType.Outside:
-                    if (rabbetDepth > depth - L)
-                        rabbetDepth = depth - L;
+                    if (rabbetDepth > depth - MinClosedSideThickness)
+                        rabbetDepth = depth - MinClosedSideThickness;
 
-                    // The lower bound is checked last, so a depth below L gives 0 rather than a
+                    // The lower bound is checked last, so a depth below MinClosedSideThickness gives 0 rather than a
                     // negative value.
                     if (rabbetDepth < 0)
                         rabbetDepth = 0;
@@ -663,7 +663,7 @@ namespace Brivelin.CyAEC.Elements.Openings
         /// The smallest material thickness that ApplyDepthLimit leaves on the closed side of the
         /// wall.
         /// </summary>
-        private const double L = 0.001;
+        private const double MinClosedSideThickness = 0.001;
         #endregion
 
         #region Fields
