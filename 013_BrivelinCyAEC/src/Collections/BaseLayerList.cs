@@ -16,7 +16,7 @@ namespace Brivelin.CyAEC.Collections
 	public class BaseLayerList : IBaseLayerList, IBaseLayerCollection, al::IList, al::ICollection, al::IEnumerable, ICloneable
 	{
 		[System.NonSerialized]
-		private BaseLayoutProperties tb = null;
+		private BaseLayoutProperties _parentLayout = null;
 		
 		//! <summary>
 		//! Storage for the actual collection object.
@@ -40,7 +40,7 @@ namespace Brivelin.CyAEC.Collections
 		/// </summary>
 		private BaseLayerList(BaseLayoutProperties L, Data M)
 		{
-			tb = L;
+			_parentLayout = L;
 			_data = M;
 		}
 		
@@ -72,7 +72,7 @@ namespace Brivelin.CyAEC.Collections
 		/// and has an initial capacity equal to the number of elements copied. 
 		/// </summary>
 		public BaseLayerList(BaseLayerList collection) : 
-		this(collection == null ? null : collection.tb, new Data())
+		this(collection == null ? null : collection._parentLayout, new Data())
 		{
 			if (collection == null)
                 throw new ArgumentNullException("collection");
@@ -104,7 +104,7 @@ namespace Brivelin.CyAEC.Collections
 		{
 			get
 			{
-				return tb;
+				return _parentLayout;
 			}
 		}
 		#endregion
@@ -327,7 +327,7 @@ namespace Brivelin.CyAEC.Collections
 			// A null entry is stored as is, with no owner or index to set on it.
 			if (_data.Items[count] != null)
 			{
-				_data.Items[count].ParentLayout = tb;
+				_data.Items[count].ParentLayout = _parentLayout;
 				_data.Items[count].LayerIndex = count;
 			}
 			// Post-increment returns the index the element was placed at, which is the old Count.
@@ -483,7 +483,7 @@ namespace Brivelin.CyAEC.Collections
 		{
 			// The clone's array is sized to Count, and the uniqueness flag is carried over so the
 			// same rule applies to the copy.
-			BaseLayerList clone = new BaseLayerList(tb, _data.Count);
+			BaseLayerList clone = new BaseLayerList(_parentLayout, _data.Count);
 			Array.Copy(_data.Items, 0, clone._data.Items, 0, _data.Count);
 			clone._data.Count = _data.Count;
 			clone._data.IsUnique = _data.IsUnique;
@@ -532,7 +532,7 @@ namespace Brivelin.CyAEC.Collections
 			int count = _data.Count;
 			// The owner layout is shared. Each layer is cloned, but ParentLayout and LayerIndex
 			// are not reassigned on the copies, and IsUnique is not carried over.
-			BaseLayerList clone = new BaseLayerList(tb, count);
+			BaseLayerList clone = new BaseLayerList(_parentLayout, count);
 			
 			//! Makes a deep copy.
 			BaseLayer[] srcItems = _data.Items, dstItems = clone._data.Items; 
@@ -727,7 +727,7 @@ namespace Brivelin.CyAEC.Collections
 			_data.Items[index] = value;
 			if (_data.Items[index] != null)
 			{
-				_data.Items[index].ParentLayout = tb;
+				_data.Items[index].ParentLayout = _parentLayout;
 				_data.Items[index].LayerIndex = index;
 			}
 			_data.Count++;
@@ -753,7 +753,7 @@ namespace Brivelin.CyAEC.Collections
 			if (collection == null)
                 throw new ArgumentNullException("collection");
 			// The view is built on the collection's own Data instance, not on a copy.
-			return new ReadOnlyList(collection.tb, collection._data);
+			return new ReadOnlyList(collection._parentLayout, collection._data);
 		}
 		
 		/// <summary>
@@ -1067,12 +1067,12 @@ namespace Brivelin.CyAEC.Collections
 		/// </summary>
 		internal void SetRange(BaseLayoutProperties lyt)
 		{
-			tb = lyt;
+			_parentLayout = lyt;
 			for (int i = 0; i < _data.Count; ++i)
 			{
 				if (_data.Items[i] != null)
 				{
-					_data.Items[i].ParentLayout = tb;
+					_data.Items[i].ParentLayout = _parentLayout;
 					_data.Items[i].LayerIndex = i;
 				}
 			}
@@ -1108,7 +1108,7 @@ namespace Brivelin.CyAEC.Collections
 			{
 				if (_data.Items[i] != null)
 				{
-					_data.Items[i].ParentLayout = tb;
+					_data.Items[i].ParentLayout = _parentLayout;
 					_data.Items[i].LayerIndex = i;
 				}
 			}
@@ -1400,7 +1400,7 @@ namespace Brivelin.CyAEC.Collections
 				BaseLayerList clone = (BaseLayerList) base.Clone();
 				// The shallow clone is wrapped again, so a clone of a read-only view is itself
 				// read-only but holds its own storage.
-				return new ReadOnlyList(clone.tb, clone._data);
+				return new ReadOnlyList(clone._parentLayout, clone._data);
 			}
 
 			public override void Insert(int index, BaseLayer value)
