@@ -38,10 +38,10 @@ namespace Brivelin.CyAEC.Collections
 		/// Shared by every constructor and by ReadOnlyList. Data is passed in so that a read-only view can
 		/// reuse the storage of another list.
 		/// </summary>
-		private BaseLayerList(BaseLayoutProperties L, Data M)
+		private BaseLayerList(BaseLayoutProperties parentLayout, Data data)
 		{
-			_parentLayout = L;
-			_data = M;
+			_parentLayout = parentLayout;
+			_data = data;
 		}
 		
 		//! <summary>
