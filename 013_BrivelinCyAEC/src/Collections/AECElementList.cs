@@ -29,9 +29,9 @@ namespace Brivelin.CyAEC.Collections
 		/// This constructor is used only by ReadOnlyAECElementList to wrap existing storage without
 		/// copying it.
 		/// </summary>
-		private AECElementList(Data L)
+		private AECElementList(Data data)
 		{
-			_data = L;
+			_data = data;
 		}
 		#endregion
 
