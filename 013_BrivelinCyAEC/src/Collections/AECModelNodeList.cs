@@ -106,10 +106,10 @@ namespace Brivelin.CyAEC.Collections
 			/// The enumerator takes Count at creation; any later change to Count makes MoveNext
 			/// throw.
 			/// </summary>
-			internal Enumerator(AECModelNodeList.Data L)
+			internal Enumerator(AECModelNodeList.Data data)
 			{
-				_data = L;
-				_count = L.Count;
+				_data = data;
+				_count = data.Count;
 				_index = -1;
 			}
 
@@ -217,9 +217,9 @@ namespace Brivelin.CyAEC.Collections
 
 		// Initializes a new ArrayList to use
 		// as `ReadOnly' or `IsUnique' decorator.
-		private AECModelNodeList(AECModelNodeList.Data L)
+		private AECModelNodeList(AECModelNodeList.Data data)
 		{
-			_data = L;
+			_data = data;
 		}
 		#endregion
 
@@ -1177,8 +1177,8 @@ namespace Brivelin.CyAEC.Collections
 			/// overridden here throw; Remove, CopyTo, IndexOf and the non-virtual members still go
 			/// through the base code.
 			/// </summary>
-			public ReadOnlyArrayList(AECModelNodeList.Data L)
-				: base(L)
+			public ReadOnlyArrayList(AECModelNodeList.Data data)
+				: base(data)
 			{
 			}
 
