@@ -17,8 +17,8 @@ namespace Brivelin.CyAEC.Collections {
       /// This constructor shares the given Data without copying it. Only FixedSizeList uses it, to
       /// build views.
       /// </summary>
-      private RoomList(Data L) {
-         this._data = L;
+      private RoomList(Data data) {
+         this._data = data;
       }      
       public RoomList() {
          this._data=new Data();
