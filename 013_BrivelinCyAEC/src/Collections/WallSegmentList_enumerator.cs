@@ -11,12 +11,12 @@ namespace Brivelin.CyAEC.Collections
       Int32 _count;
       Int32 _index;
 
-      internal Enumerator(Data L)
+      internal Enumerator(Data data)
       {
-        _data = L;
+        _data = data;
         // The count at creation is the reference for detecting a change in size during
         // enumeration.
-        _count = L.Count;
+        _count = data.Count;
         _index = -1;
       }
 
