@@ -62,12 +62,12 @@ namespace Brivelin.CyAEC.Elements
     /// <summary>
     /// Called when construct from catalog.
     /// </summary>
-    internal BaseSupport(BaseSupportProperties L)
+    internal BaseSupport(BaseSupportProperties properties)
       : base((Brivelin.CyCore.Document)null)
     {
-      int pos = this.objectProps.Add(L);
-      L.Materials.InstantiateVisuMaterials(true);
-      L.Material.UpdateVisuMaterials(this.visualizationMaterials);
+      int pos = this.objectProps.Add(properties);
+      properties.Materials.InstantiateVisuMaterials(true);
+      properties.Material.UpdateVisuMaterials(this.visualizationMaterials);
 
       ConstructSolidGeometry();
     }
