@@ -55,13 +55,13 @@ namespace Brivelin.CyAEC.Elements.Terrain
 		/// Takes the properties object itself without cloning; the dialog preview uses this so the
 		/// preview follows the live dialog data.
 		/// </summary>
-		internal TerrainElementBed(TerrainElementBedProperties L) : base((Brivelin.CyCore.Document)null) 
+		internal TerrainElementBed(TerrainElementBedProperties properties) : base((Brivelin.CyCore.Document)null) 
 		{
-			int index = objectProps.Add(L);
+			int index = objectProps.Add(properties);
 			// The preview path instantiates visualization materials with true, while the path
 			// element's matching constructor passes false.
-			L.Materials.InstantiateVisuMaterials(true);
-			L.Material.UpdateVisuMaterials(visualizationMaterials);
+			properties.Materials.InstantiateVisuMaterials(true);
+			properties.Material.UpdateVisuMaterials(visualizationMaterials);
 			ConstructSolidGeometry();
 		}
 
