@@ -46,12 +46,12 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			ConstructSolidGeometry();
 		}		
 		
-		internal TerrainElementPath(TerrainElementPathProperties L) : base((Brivelin.CyCore.Document)null) 
+		internal TerrainElementPath(TerrainElementPathProperties properties) : base((Brivelin.CyCore.Document)null) 
 		{
-			int index = objectProps.Add(L);
+			int index = objectProps.Add(properties);
 			// Passes false, unlike the bed's matching constructor which passes true.
-			L.Materials.InstantiateVisuMaterials(false);
-			L.Material.UpdateVisuMaterials(visualizationMaterials);
+			properties.Materials.InstantiateVisuMaterials(false);
+			properties.Material.UpdateVisuMaterials(visualizationMaterials);
 			ConstructSolidGeometry();
 		}
 
