@@ -37,8 +37,8 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 		/// Takes ownership of the passed properties without cloning, so the caller must not reuse
 		/// that instance for another element.
 		/// </summary>
-		internal TerrainFormHeightLine(TerrainFormHeightLineProperties L):base((Brivelin.CyCore.Document)null) {
-			int LId = this.objectProps.Add(L);
+		internal TerrainFormHeightLine(TerrainFormHeightLineProperties properties):base((Brivelin.CyCore.Document)null) {
+			int LId = this.objectProps.Add(properties);
 		}
 
 		public TerrainFormHeightLine(TerrainFormHeightLine source) : base(source) {
