@@ -31,8 +31,8 @@ namespace Brivelin.CyAEC.Elements.Terrain {
 			int LId = this.objectProps.Add(P);
 		}
 
-		internal TerrainFormHeightPoint(TerrainFormHeightPointProperties L):base((Brivelin.CyCore.Document)null) {
-			int LId = this.objectProps.Add(L);
+		internal TerrainFormHeightPoint(TerrainFormHeightPointProperties properties):base((Brivelin.CyCore.Document)null) {
+			int LId = this.objectProps.Add(properties);
 		}
 
 		public TerrainFormHeightPoint(TerrainFormHeightPoint source) : base(source) {
