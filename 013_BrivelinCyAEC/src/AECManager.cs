@@ -346,10 +346,10 @@ namespace Brivelin.CyAEC
         /// order. Objects without a resolvable foil or storey are skipped, and so is any exception
         /// thrown per object, so one broken object never stops the scan.
         /// </summary>
-        private static List<BStory> GetStoriesList(BaseObjectCollList L)
+        private static List<BStory> GetStoriesList(BaseObjectCollList objects)
         {
             List<BStory> stories = new List<BStory>();
-            foreach (BaseObject baseObject in L)
+            foreach (BaseObject baseObject in objects)
             {
                 try
                 {
