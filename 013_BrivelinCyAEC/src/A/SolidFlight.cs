@@ -215,7 +215,7 @@ namespace A
 		/// Cuts the given solids out of mFlightPanel. This needs a prior successful CreateSolids;
 		/// otherwise mFlightPanel is null. Either argument may be null and is then skipped.
 		/// </summary>
-		internal override void L(Brivelin.CySolid.Solid first, Brivelin.CySolid.Solid second)
+		internal override void CutHoles(Brivelin.CySolid.Solid first, Brivelin.CySolid.Solid second)
 		{
 			if (first != null)
 			{

@@ -185,7 +185,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// </summary>
 		/// <param name="holeFirst"></param>
 		/// <param name="holeLast"></param>
-		internal override void L(Solid holeFirst,Solid holeLast)
+		internal override void CutHoles(Solid holeFirst,Solid holeLast)
 		{
 			try
 			{

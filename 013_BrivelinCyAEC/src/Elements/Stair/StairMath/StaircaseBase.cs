@@ -107,7 +107,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			return mAddedSolids.Add(solid);
 		}
 
-		internal virtual void L(Solid L, Solid M)
+		internal virtual void CutHoles(Solid holeFirst, Solid holeLast)
 		{
 		}
 
