@@ -88,8 +88,8 @@ namespace A
         {
             // The range is half-open with a 1e-8 shift: a distance exactly at the end belongs to
             // the next segment, so two joined segments never both claim a point.
-            double d = hw + mLength;
-            double d1 = this.hw - 1E-08;
+            double d = mStartX + mLength;
+            double d1 = this.mStartX - 1E-08;
             double d2 = d - 1E-08;
             if (distance >= d1 && distance < d2)
                 return true;
@@ -154,9 +154,9 @@ namespace A
         {
             try
             {
-                // The distance is made local to this segment by subtracting hw, then turned into a
+                // The distance is made local to this segment by subtracting mStartX, then turned into a
                 // swept angle by dividing by the absolute radius.
-                double d = dDistance - hw;
+                double d = dDistance - mStartX;
                 double d1 = Util.Abs(mRadius);
                 double d2 = d / d1;
                 // The signed radius decides the side: with a negative radius the offset goes the
@@ -164,14 +164,14 @@ namespace A
                 double num = mRadius - mRadius * Util.Cos(d2);
                 double num1 = d1 * Util.Sin(d2);
                 // The local offset is rotated by the start direction minus 90 degrees, so that at
-                // zero distance the curve leaves the start point along direction hv.
-                d2 = hv - Math.PI / 2;
+                // zero distance the curve leaves the start point along direction mDirection.
+                d2 = mDirection - Math.PI / 2;
                 double d3 = Util.Sin(d2);
                 double num2 = Util.Cos(d2);
                 double d4 = num * num2 - num1 * d3;
                 double d5 = num * d3 + num1 * num2;
-                pt.x = ht + d4;
-                pt.y = hu + d5;
+                pt.x = mStartPointX + d4;
+                pt.y = mStartPointY + d5;
                 return true;
             }
             catch
@@ -205,16 +205,16 @@ namespace A
             if (base.SetElement(x2, y2, x1, y1))
             {
                 double pIDOUBLE = 2 * Math.PI;
-                hv += Math.PI;
+                mDirection += Math.PI;
                 // The direction is kept in the range [0, 2*pi); a value within 1e-8 of 2*pi is
                 // snapped to 0.
-                if (hv - 1E-08 > pIDOUBLE)
+                if (mDirection - 1E-08 > pIDOUBLE)
                 {
-                    hv = hv - pIDOUBLE;
+                    mDirection = mDirection - pIDOUBLE;
                 }
-                if (Util.Abs(hv - pIDOUBLE) < 1E-08)
+                if (Util.Abs(mDirection - pIDOUBLE) < 1E-08)
                 {
-                    hv = 0;
+                    mDirection = 0;
                 }
                 return true;
             }
@@ -242,9 +242,9 @@ namespace A
             mLength = Util.Abs(mRadius) * mAngle;
             // The center lies one signed radius from the start point, perpendicular to the start
             // direction, matching the offset used in GetPositionXY.
-            double d = hv - Math.PI / 2;
-            CenterX = ht + mRadius * Util.Cos(d);
-            CenterY = hu + mRadius * Util.Sin(d);
+            double d = mDirection - Math.PI / 2;
+            CenterX = mStartPointX + mRadius * Util.Cos(d);
+            CenterY = mStartPointY + mRadius * Util.Sin(d);
         }
 
         public bool IsOnCurve(double x, double y, double tolerance)
@@ -272,8 +272,8 @@ namespace A
         {
             double d = 57.29577951308232;
             double d2 = 0.017453292519943295;
-            double d1 = x - ht;
-            double d3 = y - hu;
+            double d1 = x - mStartPointX;
+            double d3 = y - mStartPointY;
             // Points at the start or the end are matched first by distance alone, before the
             // radius test, so end points are always found.
             if (Util.Sqrt(d1 * d1 + d3 * d3) < 1E-08)
@@ -282,7 +282,7 @@ namespace A
                 return true;
             }
             Vector2 vector = new Vector2(0, 0);
-            double num = hw + mLength;
+            double num = mStartX + mLength;
             GetPositionXY(num, ref vector);
             d1 = x - vector.x;
             d3 = y - vector.y;
@@ -303,8 +303,8 @@ namespace A
             // sides of the atan2 branch cut, the point angle is moved by 360 to keep the sweep
             // continuous in the turning direction.
             double num2 = Util.Atan2(d3, d1) * d;
-            d1 = ht - CenterX;
-            d3 = hu - CenterY;
+            d1 = mStartPointX - CenterX;
+            d3 = mStartPointY - CenterY;
             double num3 = Util.Atan2(d3, d1) * d;
             double num4 = mAngle * d;
             double num5 = 0;
@@ -340,7 +340,7 @@ namespace A
         }
         internal override double T()
         {
-            return hw + mLength / 2;
+            return mStartX + mLength / 2;
         }
         internal override bool H(double distance, ref double angle)
         {
@@ -351,8 +351,8 @@ namespace A
             // Dividing by the signed radius makes the tangent angle decrease for clockwise arcs
             // and increase for counter-clockwise ones; a slightly negative result is wrapped into
             // [0, 2*pi).
-            double num = (distance - hw) / mRadius;
-            angle = hv - num;
+            double num = (distance - mStartX) / mRadius;
+            angle = mDirection - num;
             if (angle < -1E-08)
             {
                 angle = angle + 2 * Math.PI;
@@ -362,7 +362,7 @@ namespace A
         /// <summary>
         /// The line from start to end is intersected with this arc. When both circle hits lie on
         /// the arc, the one nearer to start wins, and distance is returned as an absolute distance
-        /// (hw plus the arc length).
+        /// (mStartX plus the arc length).
         /// </summary>
         internal override bool U(Vector2 start, Vector2 end, ref double distance, ref Vector2 point, double tolerance)
         {
@@ -470,7 +470,7 @@ namespace A
                             num6 = ci2;
                         }
                     }
-                    distance = hw + num6;
+                    distance = mStartX + num6;
                     return true;
                 }
             }

@@ -54,8 +54,8 @@ namespace A
         }
         internal override bool L(double distance)
         {
-            double d = hw + mLength;
-            double d1 = hw - 1E-08;
+            double d = mStartX + mLength;
+            double d1 = mStartX - 1E-08;
             double d2 = d - 1E-08;
             if (distance >= d1 && distance < d2)
                 return true;
@@ -112,9 +112,9 @@ namespace A
         }
         public override bool GetPositionXY(double dDistance, ref Vector2 pt)
         {
-            double d = dDistance - hw;
-            pt.x = ht + d * Util.Cos(hv);
-            pt.y = hu + d * Util.Sin(hv);
+            double d = dDistance - mStartX;
+            pt.x = mStartPointX + d * Util.Cos(mDirection);
+            pt.y = mStartPointY + d * Util.Sin(mDirection);
             return true;
         }
         internal override double P()
@@ -123,27 +123,27 @@ namespace A
         }
         internal override double T()
         {
-            return hw + mLength / 2;
+            return mStartX + mLength / 2;
         }
         internal override bool H(double distance, ref double angle)
         {
-            angle = hv;
+            angle = mDirection;
             return true;
         }
         internal override bool U(Vector2 start, Vector2 end, ref double distance, ref Vector2 point, double tolerance)
         {
             // The segment is rebuilt from the start point, the direction and the length, so it
             // stays consistent with GetPositionXY.
-            Line2 line2 = new Line2(ht, hu, ht + Util.Cos(hv) * mLength, hu + Util.Sin(hv) * mLength);
+            Line2 line2 = new Line2(mStartPointX, mStartPointY, mStartPointX + Util.Cos(mDirection) * mLength, mStartPointY + Util.Sin(mDirection) * mLength);
             Line2 line21 = new Line2(start, end);
             if (line2.IntersectLine(line21, point) != Line2.IntersectLineResult.None)
             {
                 if (StairGeometry.L(point, line2.p1, line2.p2, tolerance))
                 {
-                    double num = point.x - ht;
-                    double num1 = point.y - hu;
+                    double num = point.x - mStartPointX;
+                    double num1 = point.y - mStartPointY;
                     double num2 = Util.Sqrt(num * num + num1 * num1);
-                    distance = hw + num2;
+                    distance = mStartX + num2;
                     return true;
                 }
             }
@@ -151,14 +151,14 @@ namespace A
         }
         internal override bool W(double x, double y, double tolerance, ref double distance)
         {
-            Line2 line2 = new Line2(ht, hu, ht + Util.Cos(hv) * mLength, hu + Util.Sin(hv) * mLength);
+            Line2 line2 = new Line2(mStartPointX, mStartPointY, mStartPointX + Util.Cos(mDirection) * mLength, mStartPointY + Util.Sin(mDirection) * mLength);
             // A point off the line by more than the tolerance (plus 1e-8) is rejected.
             if (StairGeometry.L(new Vector2(x, y), line2, tolerance + 1E-08))
             {
-                double num = x - ht;
-                double num1 = y - hu;
+                double num = x - mStartPointX;
+                double num1 = y - mStartPointY;
                 double num2 = Util.Sqrt(num * num + num1 * num1);
-                distance = hw + num2;
+                distance = mStartX + num2;
                 return true;
             }
             return false;

@@ -16,8 +16,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
         /// Lines of this length or shorter are rejected by SetElement as degenerate.
         /// </summary>
         internal const double MinLineLen       = 1E-8;
-		internal double      hv, hw;
-		internal double      ht,hu;
+		internal double      mDirection, mStartX;
+		internal double      mStartPointX,mStartPointY;
         internal object      mTag;
         internal CurveBaseEle mPrevElement, mNextElement;
         internal bool        mEven = false;
@@ -51,7 +51,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
         /// </summary>
         internal void O(CurveBaseEle src)
         {
-            hw = src.hw; hu = src.hu; ht = src.ht; hv = src.hv;
+            mStartX = src.mStartX; mStartPointY = src.mStartPointY; mStartPointX = src.mStartPointX; mDirection = src.mDirection;
             mTag = src.mTag;
             mEven = src.mEven;
         }
@@ -72,10 +72,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			Double dx = x2-x1;
 			Double dy = y2-y1;
 			Double dlen=Util.Sqrt(dx*dx+dy*dy);
-			ht=x1;hu=y1;
+			mStartPointX=x1;mStartPointY=y1;
 			if(dlen>MinLineLen)
 			{
-				hv = Util.Atan2 (dy, dx);
+				mDirection = Util.Atan2 (dy, dx);
 				return true;
 			}
 			else
@@ -85,7 +85,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// <param name="dStartX">Starting abscissa.</param>
 		public virtual void SetStartX(Double dStartX)
 		{
-			hw = dStartX;
+			mStartX = dStartX;
 		}
 
 		/// <summary>Gets the length of the element.</summary>
@@ -352,7 +352,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			get
 			{
-				return hw;
+				return mStartX;
 			}
 		}
 
@@ -360,7 +360,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		{
 			get
 			{ 
-				return hw+GetElemLenght();
+				return mStartX+GetElemLenght();
 			}
 		}
         public Object Tag

@@ -888,11 +888,11 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 }
             }
             ArcStairCurve R1 = new ArcStairCurve(pArc);
-            R1.ht = SCN.p2.x;
-            R1.hu = SCN.p2.y;
+            R1.mStartPointX = SCN.p2.x;
+            R1.mStartPointY = SCN.p2.y;
             R1.mLength = pArc.mLength / 2;
             R1.mAngle = pArc.mAngle / 2;
-            R1.hv = dd;
+            R1.mDirection = dd;
             length = length + pArc.mLength / 2;
             int a = elements.Add(R1);
             return true;
@@ -913,7 +913,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 ArcStairCurve BO = (ArcStairCurve)elements[iRows];
                 BO.mLength = pBo.mLength / 2.0;
                 BO.mAngle = pBo.mAngle / 2.0;
-                BO.hw = length;
+                BO.mStartX = length;
                 length = length + pBo.mLength / 2.0;
                 return true;
             } catch {
@@ -1016,10 +1016,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                         {
                             double dNextAngle = 0.0;
                             double dThisAngle = 0.0;
-                            if (!pArcElement.H((pArcElement.hw + pArcElement.GetElemLenght()), ref dNextAngle)) {
+                            if (!pArcElement.H((pArcElement.mStartX + pArcElement.GetElemLenght()), ref dNextAngle)) {
                                 return false;
                             }
-                            if (!pNextLine.H(pNextLine.hw, ref dThisAngle)) {
+                            if (!pNextLine.H(pNextLine.mStartX, ref dThisAngle)) {
                                 return false;
                             }
                             pDirVec1.x = Util.Cos(dNextAngle);
@@ -1036,10 +1036,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                         {
                             double dThisAngle = 0.0;
                             double dPrevAngle = 0.0;
-                            if (!pArcElement.H(pArcElement.hw, ref dThisAngle)) {
+                            if (!pArcElement.H(pArcElement.mStartX, ref dThisAngle)) {
                                 return false;
                             }
-                            if (!pPrevLine.H((pPrevLine.hw + pPrevLine.GetElemLenght()), ref dPrevAngle)) {
+                            if (!pPrevLine.H((pPrevLine.mStartX + pPrevLine.GetElemLenght()), ref dPrevAngle)) {
                                 return false;
                             }
                             pDirVec1.x = Util.Cos(dThisAngle);
