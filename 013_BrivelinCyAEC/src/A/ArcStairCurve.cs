@@ -30,7 +30,7 @@ namespace A
 
         public void CopyFrom(ArcStairCurve other)
         {
-            base.O(other);
+            base.CopyFrom(other);
             mLength = other.mLength;
             mRadius = other.mRadius;
             mAngle = other.mAngle;

@@ -26,7 +26,7 @@ namespace A
 
         public void CopyFrom(LinearStairCurve other)
         {
-            base.O(other);
+            base.CopyFrom(other);
             mLength = other.mLength;
         }
         #endregion

@@ -38,7 +38,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 
         internal CurveBaseEle (CurveBaseEle e)
         {
-            this.O (e);
+            this.CopyFrom (e);
         }
 
 		#endregion
@@ -49,7 +49,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
         /// Copies geometry, tag and ignore flag but not the prev and next chain links, so a copied
         /// element is not linked into any chain.
         /// </summary>
-        internal void O(CurveBaseEle src)
+        internal void CopyFrom(CurveBaseEle src)
         {
             mStartX = src.mStartX; mStartPointY = src.mStartPointY; mStartPointX = src.mStartPointX; mDirection = src.mDirection;
             mTag = src.mTag;
