@@ -742,7 +742,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         public static void AddOneWall(Elements.BaseWall w, BFoil foil, IntersectionMode intersectionMode, bool breakNewWall, bool addAdditional, BaseObjectCollList affectedWalls)
         {
             // Uses the default tolerance and intersects walls that are newly hit.
-            AddOneWall(w, foil, intersectionMode, breakNewWall, addAdditional, affectedWalls, true, hp);
+            AddOneWall(w, foil, intersectionMode, breakNewWall, addAdditional, affectedWalls, true, DefaultTolerance);
         }
 
         /// <summary>
@@ -750,7 +750,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// </summary>
         public static void AddOneWall(Elements.BaseWall w, BFoil foil, IntersectionMode intersectionMode, bool breakNewWall, bool addAdditional, BaseObjectCollList affectedWalls, bool intersectNewHitted)
         {
-            AddOneWall(w, foil, intersectionMode, breakNewWall, addAdditional, affectedWalls, intersectNewHitted, hp);
+            AddOneWall(w, foil, intersectionMode, breakNewWall, addAdditional, affectedWalls, intersectNewHitted, DefaultTolerance);
         }
 
         /// <summary>

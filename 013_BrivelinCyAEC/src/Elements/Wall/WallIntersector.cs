@@ -11,7 +11,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 		WallIntersector()
 		{
 		}
-		static readonly double hp = 0.001;
+		static readonly double DefaultTolerance = 0.001;
 		/// <summary>
 		/// Distance tolerance for treating corners as coinciding or lying on an edge.
 		/// </summary>
