@@ -602,7 +602,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         {
             // Stores the tolerance in a static field; later calls without a tolerance, and the
             // duplicate-point cleanup below, use whatever value was stored last.
-            hq = intersectionTolerance;
+            Tolerance = intersectionTolerance;
 
             // If intersection mode is never, exit function
             if (w.IntersectionMode == IntersectionMode.Never)
@@ -697,7 +697,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 {
                     if (!(baseWall is Elements.DivideRoomWall))
                     {
-                        baseWall.TopViewEdgesIntersected.Points.RemoveDuplicates(hq, false);
+                        baseWall.TopViewEdgesIntersected.Points.RemoveDuplicates(Tolerance, false);
                         if (baseWall.TopViewEdgesIntersected.PointCount >= 4)
                         {
                             baseWall.TopViewEdgesIntersected.RemoveUnnecessaryPoints();
@@ -722,7 +722,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
                 if (!(w is Elements.DivideRoomWall))
                 {
-                    w.TopViewEdgesIntersected.Points.RemoveDuplicates(hq, false);
+                    w.TopViewEdgesIntersected.Points.RemoveDuplicates(Tolerance, false);
                     if (w.TopViewEdgesIntersected.PointCount >= 4)
                     {
                         w.TopViewEdgesIntersected.RemoveUnnecessaryPoints();

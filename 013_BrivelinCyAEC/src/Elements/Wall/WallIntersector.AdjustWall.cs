@@ -624,7 +624,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
             // A parallel or anti-parallel wall counts as a hit near the beginning when its outline
             // contains wall0's corner 0 or corner 3.
-            if (v0.NearEqual(v1, hq) || v0.NearEqual(v1.Inverted(), hq))// retrieves coplanar blocks in same block mode ( slightly redundant but ok )
+            if (v0.NearEqual(v1, Tolerance) || v0.NearEqual(v1.Inverted(), Tolerance))// retrieves coplanar blocks in same block mode ( slightly redundant but ok )
             {
                 if (wall1.TopViewEdgesIntersected.IsPointInside(wall0.TopViewEdges[0], true, true) ||
                     wall1.TopViewEdgesIntersected.IsPointInside(wall0.TopViewEdges[3], true, true))
@@ -656,7 +656,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 {
                     bHit1 = false;
                     Vector2 vX = new Vector2(wallX.Direction);
-                    if (v0.NearEqual(vX, hq) || v0.NearEqual(vX.Inverted(), hq))
+                    if (v0.NearEqual(vX, Tolerance) || v0.NearEqual(vX.Inverted(), Tolerance))
                     {
                         if (wallX.TopViewEdgesIntersected.IsPointInside(wall0.TopViewEdges[0], true, true) ||
                             wallX.TopViewEdgesIntersected.IsPointInside(wall0.TopViewEdges[3], true, true))

@@ -28,7 +28,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         case IntersectionLocation.Beginning:
                             // Any one of the four corner pairings is enough here, whether crossed
                             // or straight. This is looser than IntersectMatchingEnds, which needs
-                            // both crossed pairs under the hq tolerance.
+                            // both crossed pairs under the Tolerance tolerance.
                             if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4]) ||
                                 wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1]) ||
                                 wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1]) ||
@@ -282,7 +282,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
         /// <summary>
         /// Joins two walls whose end outlines coincide, with both corners matching crosswise under
-        /// the hq tolerance. The side lines are then extended with PerpLineToIntersection instead
+        /// the Tolerance tolerance. The side lines are then extended with PerpLineToIntersection instead
         /// of a plain line intersection.
         /// </summary>
         private static bool IntersectMatchingEnds(BaseWall wall0, IntersectionLocation wall0Loc, BaseWall wall1, IntersectionLocation wall1Loc)
@@ -298,8 +298,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                             // Both conditions must hold: P1 to the other wall's P4 and P4 to its
                             // P1. This means the two ends overlap exactly, with the walls facing
                             // opposite ways.
-                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], hq) &&
-                                wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], hq))
+                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], Tolerance) &&
+                                wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], Tolerance))
                             {
                                 // Both end faces are cleared because they lie on top of each other
                                 // inside the joint.
@@ -322,8 +322,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                             // For Beginning against End the crossed pairs are P1 with P2 and P4
                             // with P3, which are the corners that coincide when two walls continue
                             // in the same direction.
-                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], hq) &&
-                                wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], hq))
+                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], Tolerance) &&
+                                wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], Tolerance))
                             {
                                 wall0.WallSides[(int)TopViewPolygon.P4].Segments.Clear();
                                 wall1.WallSides[(int)TopViewPolygon.P2].Segments.Clear();
@@ -344,8 +344,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                         case IntersectionLocation.Beginning:
                             // This is the mirror of the Beginning/End case: wall0's P2 and P3 must
                             // coincide with wall1's P1 and P4.
-                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], hq) &&
-                                wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], hq))
+                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], Tolerance) &&
+                                wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], Tolerance))
                             {
                                 wall0.WallSides[(int)TopViewPolygon.P2].Segments.Clear();
                                 wall1.WallSides[(int)TopViewPolygon.P4].Segments.Clear();
@@ -361,8 +361,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                             break;
                         case IntersectionLocation.End:
                             // Both Ends must coincide crosswise: P2 with P3 and P3 with P2.
-                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], hq) &&
-                                wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], hq))
+                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], Tolerance) &&
+                                wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], Tolerance))
                             {
                                 wall0.WallSides[(int)TopViewPolygon.P2].Segments.Clear();
                                 wall1.WallSides[(int)TopViewPolygon.P2].Segments.Clear();
@@ -384,7 +384,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
         /// <summary>
         /// Handles walls that share only one corner. Each branch first finds which corner pair
-        /// coincides under hq. Where needed it then uses OnLineSegment to decide which wall's end
+        /// coincides under Tolerance. Where needed it then uses OnLineSegment to decide which wall's end
         /// face is hidden and clears only that one. Returns false when no branch returns.
         /// </summary>
         private static bool IntersectSharedCorner(BaseWall wall0, IntersectionLocation wall0Loc, BaseWall wall1, IntersectionLocation wall1Loc)
@@ -399,7 +399,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         case IntersectionLocation.Beginning:
                             // When the P1 corners are shared, no end face is cleared. Only the
                             // side lines are extended, up to the other wall's end edge (top).
-                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], hq))
+                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], Tolerance))
                             {
                                 // intersect left sides
                                 line0s = CreateLine(wall0, (int)TopViewPolygon.P1, true);
@@ -414,7 +414,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 bool bResult2 = UpdateLine(left, line1s, left.p2);
                                 return true;
                             }
-                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], hq))
+                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], Tolerance))
                             {
                                 // intersect left sides
                                 line0e = CreateLine(wall0, (int)TopViewPolygon.P3, false);
@@ -426,12 +426,12 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 bool bResult4 = UpdateLine(line1e, left, line1e.p2);
                                 return true;
                             }
-                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], hq))
+                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], Tolerance))
                             {
                                 // When the corners touch crosswise, the end that lies along the
                                 // other's end edge is the hidden one. Wall0's face is cleared only
                                 // if its other corner lies on wall1's end edge.
-                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, hq))
+                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, Tolerance))
                                 {
                                     // Only wall0 loses its face, because wall1's end edge still
                                     // extends beyond it.
@@ -447,7 +447,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                     bool bResult6 = UpdateLine(line0e, top, line0e.p2);
                                     return true;
                                 }
-                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, hq))
+                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, Tolerance))
                                 {
                                     // In the opposite case wall1's corner lies on wall0's end
                                     // edge, so wall1's end face is the hidden one.
@@ -466,11 +466,11 @@ namespace Brivelin.CyAEC.Elements.Wall
                             // This is a separate if, not an else-if. It still runs when the
                             // crosswise P1/P4 test matched but neither OnLineSegment test held,
                             // because that branch did not return.
-                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], hq))
+                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], Tolerance))
                             {
                                 // The same containment test applies with the roles of P1 and P4
                                 // swapped.
-                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, hq))
+                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, Tolerance))
                                 {
                                     wall0.WallSides[(int)TopViewPolygon.P4].Segments.Clear();
 
@@ -484,7 +484,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                                     return true;
                                 }
-                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, hq))
+                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, Tolerance))
                                 {
                                     wall1.WallSides[(int)TopViewPolygon.P4].Segments.Clear();
 
@@ -506,7 +506,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         case IntersectionLocation.End:
                             // Beginning of wall0 against End of wall1: a shared P1/P3 corner
                             // extends wall0's side to wall1's bottom edge (P2) and vice versa.
-                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], hq))
+                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], Tolerance))
                             {
                                 // intersect left sides
                                 left = CreateLine(wall0, (int)TopViewPolygon.P4, true);
@@ -518,7 +518,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 bool bResult2 = UpdateLine(bottom, line0s, bottom.p2);
                                 return true;
                             }
-                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], hq))
+                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], Tolerance))
                             {
                                 // intersect left sides
                                 left = CreateLine(wall0, (int)TopViewPolygon.P4, true);
@@ -530,11 +530,11 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 bool bResult4 = UpdateLine(line0e, bottom, line0e.p2);
                                 return true;
                             }
-                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], hq))
+                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], Tolerance))
                             {
                                 // Crossed contact at P1/P2. Wall0's P4 lying on wall1's P2–P3 edge
                                 // marks wall0's Beginning face as hidden.
-                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, hq))
+                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, Tolerance))
                                 {
                                     wall0.WallSides[(int)TopViewPolygon.P4].Segments.Clear();
                                     // intersect left sides
@@ -547,7 +547,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                     bool bResult6 = UpdateLine(line0e, bottom, line0e.p2);
                                     return true;
                                 }
-                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, hq))
+                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, Tolerance))
                                 {
                                     // Wall1 meets the joint at its End, so its face to clear is
                                     // P2, not P4.
@@ -565,9 +565,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                             }
                             // As at the earlier Beginning case, this test still runs after a P1/P2
                             // match whose containment tests both failed.
-                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], hq))
+                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], Tolerance))
                             {
-                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, hq))
+                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, Tolerance))
                                 {
                                     wall0.WallSides[(int)TopViewPolygon.P4].Segments.Clear();
                                     // intersect left sides
@@ -580,7 +580,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                     bool bResult6 = UpdateLine(bottom, line0s, line0s.p1);
                                     return true;
                                 }
-                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, hq))
+                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, Tolerance))
                                 {
                                     wall1.WallSides[(int)TopViewPolygon.P2].Segments.Clear();
                                     // intersect left sides
@@ -604,7 +604,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                             // End of wall0 against Beginning of wall1: P2 meeting P4 extends
                             // wall0's P1 side to wall1's top edge, and wall1's P3 side to wall0's
                             // right edge.
-                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], hq))
+                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], Tolerance))
                             {
                                 // intersect left sides
                                 line0s = CreateLine(wall0, (int)TopViewPolygon.P1, false);
@@ -616,7 +616,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 bool bResult2 = UpdateLine(line1e, right, line1e.p2);
                                 return true;
                             }
-                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], hq))
+                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], Tolerance))
                             {
                                 // intersect left sides
                                 right = CreateLine(wall0, (int)TopViewPolygon.P2, true);
@@ -628,9 +628,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 bool bResult4 = UpdateLine(top, line0e, line0e.p1);
                                 return true;
                             }
-                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], hq))
+                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], Tolerance))
                             {
-                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, hq))
+                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, Tolerance))
                                 {
                                     wall0.WallSides[(int)TopViewPolygon.P2].Segments.Clear();
                                     // intersect left sides
@@ -643,7 +643,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                     bool bResult6 = UpdateLine(top, line0e, line0e.p1);
                                     return true;
                                 }
-                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, hq))
+                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, Tolerance))
                                 {
                                     wall1.WallSides[(int)TopViewPolygon.P4].Segments.Clear();
                                     // intersect left sides
@@ -659,9 +659,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                             }
                             // This is reached after a P2/P1 match whose containment tests both
                             // failed, as well as when P2/P1 did not match.
-                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], hq))
+                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], Tolerance))
                             {
-                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, hq))
+                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P4], false, Tolerance))
                                 {
                                     wall0.WallSides[(int)TopViewPolygon.P2].Segments.Clear();
                                     // intersect left sides
@@ -674,7 +674,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                     bool bResult6 = UpdateLine(line1e, line0e, line1e.p2);
                                     return true;
                                 }
-                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, hq))
+                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P1].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, Tolerance))
                                 {
                                     wall1.WallSides[(int)TopViewPolygon.P4].Segments.Clear();
                                     // intersect left sides
@@ -692,7 +692,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         case IntersectionLocation.End:
                             // Both Ends share a corner at P2 or P3. The sides run to the other
                             // wall's bottom and right edges, and no face is cleared.
-                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], hq))
+                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], Tolerance))
                             {
                                 // intersect left sides
                                 line0s = CreateLine(wall0, (int)TopViewPolygon.P1, false);
@@ -704,7 +704,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 bool bResult2 = UpdateLine(line1s, right, line1s.p2);
                                 return true;
                             }
-                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], hq))
+                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], Tolerance))
                             {
                                 // intersect left sides
                                 right = CreateLine(wall0, (int)TopViewPolygon.P2, true);
@@ -716,11 +716,11 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 bool bResult4 = UpdateLine(bottom, line0e, bottom.p2);
                                 return true;
                             }
-                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], hq))
+                            else if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], Tolerance))
                             {
                                 // Crossed P2/P3 contact. Wall0's P3 lying on wall1's end edge
                                 // means wall0's End face is the hidden one.
-                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, hq))
+                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, Tolerance))
                                 {
                                     wall0.WallSides[(int)TopViewPolygon.P2].Segments.Clear();
                                     // intersect left sides
@@ -733,7 +733,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                     bool bResult6 = UpdateLine(bottom, line0e, line0e.p1);
                                     return true;
                                 }
-                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, hq))
+                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, Tolerance))
                                 {
                                     wall1.WallSides[(int)TopViewPolygon.P2].Segments.Clear();
                                     // intersect left sides
@@ -749,9 +749,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                             }
                             // Evaluated after any P2/P3 crosswise match whose containment tests
                             // both failed.
-                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], hq))
+                            if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3].NearEqual(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], Tolerance))
                             {
-                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, hq))
+                                if (wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2].OnLineSegment(wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, Tolerance))
                                 {
                                     wall0.WallSides[(int)TopViewPolygon.P2].Segments.Clear();
                                     // intersect left sides
@@ -764,7 +764,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                     bool bResult6 = UpdateLine(line1s, line0e, line1s.p2);
                                     return true;
                                 }
-                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, hq))
+                                else if (wall1.TopViewEdgesIntersected[(int)TopViewPolygon.P3].OnLineSegment(wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P2], wall0.TopViewEdgesIntersected[(int)TopViewPolygon.P3], false, Tolerance))
                                 {
                                     wall1.WallSides[(int)TopViewPolygon.P2].Segments.Clear();
                                     // intersect left sides

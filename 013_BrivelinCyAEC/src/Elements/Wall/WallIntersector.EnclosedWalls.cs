@@ -236,11 +236,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 			{
 				foreach (BaseWall current6 in baseL)
 				{
-					// Parallel or antiparallel within tolerance hq. If any corner of one wall lies
+					// Parallel or antiparallel within tolerance Tolerance. If any corner of one wall lies
 					// on an outer edge of the other, current6 is dropped, but only when it is not
 					// recorded as intersecting baseC. Both orders of every pair are visited, so
 					// either wall of a touching pair may go.
-					if (current5 != current6 && (current5.Direction.NearEqual(current6.Direction, WallIntersector.hq) || current5.Direction.NearEqual(current6.Direction.Inverted(), WallIntersector.hq)))
+					if (current5 != current6 && (current5.Direction.NearEqual(current6.Direction, WallIntersector.Tolerance) || current5.Direction.NearEqual(current6.Direction.Inverted(), WallIntersector.Tolerance)))
 					{
 						if (current5.TopViewEdges[0].OnLineSegment(current6.TopViewEdges[0], current6.TopViewEdges[1], false) || current5.TopViewEdges[1].OnLineSegment(current6.TopViewEdges[0], current6.TopViewEdges[1], false) || current5.TopViewEdges[2].OnLineSegment(current6.TopViewEdges[0], current6.TopViewEdges[1], false) || current5.TopViewEdges[3].OnLineSegment(current6.TopViewEdges[0], current6.TopViewEdges[1], false))
 						{

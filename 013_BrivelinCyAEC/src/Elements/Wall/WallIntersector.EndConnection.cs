@@ -41,9 +41,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                     Line2 startEdge = new Line2(wall.TopViewEdgesIntersected[0], wall.TopViewEdgesIntersected[3]);
                     // The whole start edge (both its points) lies on one long side of otherWall,
                     // for example a wall ending flush against the face of the other.
-                    if (startEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], hq) && startEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], hq))
+                    if (startEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], Tolerance) && startEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], Tolerance))
                         return true;
-                    if (startEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], hq) && startEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], hq))
+                    if (startEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], Tolerance) && startEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], Tolerance))
                         return true;
                     // Otherwise it is enough that any corner of otherWall lies on the start edge.
                     if (otherWall.TopViewEdgesIntersected[0].OnLineSegment(startEdge.p1, startEdge.p2) || otherWall.TopViewEdgesIntersected[1].OnLineSegment(startEdge.p1, startEdge.p2) ||
@@ -53,9 +53,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                 }
 
                 Line2 endEdge = new Line2(wall.TopViewEdgesIntersected[1], wall.TopViewEdgesIntersected[2]);
-                if (endEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], hq) && endEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], hq))
+                if (endEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], Tolerance) && endEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], Tolerance))
                     return true;
-                if (endEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], hq) && endEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], hq))
+                if (endEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], Tolerance) && endEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], Tolerance))
                     return true;
                 if (otherWall.TopViewEdgesIntersected[0].OnLineSegment(endEdge.p1, endEdge.p2) || otherWall.TopViewEdgesIntersected[1].OnLineSegment(endEdge.p1, endEdge.p2) ||
                     otherWall.TopViewEdgesIntersected[2].OnLineSegment(endEdge.p1, endEdge.p2) || otherWall.TopViewEdgesIntersected[3].OnLineSegment(endEdge.p1, endEdge.p2))
@@ -78,9 +78,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                 if (atStart)
                 {
                     Line2 startEdge = new Line2(wall.TopViewEdgesIntersected[0], wall.TopViewEdgesIntersected[3]);
-                    if (startEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], hq) && startEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], hq))
+                    if (startEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], Tolerance) && startEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], Tolerance))
                         return true;
-                    if (startEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], hq) && startEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], hq))
+                    if (startEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], Tolerance) && startEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], Tolerance))
                         return true;
                     if (otherWall.TopViewEdgesIntersected[0].OnLineSegment(startEdge.p1, startEdge.p2) || otherWall.TopViewEdgesIntersected[1].OnLineSegment(startEdge.p1, startEdge.p2) ||
                         otherWall.TopViewEdgesIntersected[2].OnLineSegment(startEdge.p1, startEdge.p2) || otherWall.TopViewEdgesIntersected[3].OnLineSegment(startEdge.p1, startEdge.p2))
@@ -88,9 +88,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                     return false;
                 }
                 Line2 endEdge = new Line2(wall.TopViewEdgesIntersected[1], wall.TopViewEdgesIntersected[2]);
-                if (endEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], hq) && endEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], hq))
+                if (endEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], Tolerance) && endEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1], Tolerance))
                     return true;
-                if (endEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], hq) && endEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], hq))
+                if (endEdge.p1.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], Tolerance) && endEdge.p2.OnLineSegment(otherWall.TopViewEdgesIntersected[2], otherWall.TopViewEdgesIntersected[3], Tolerance))
                     return true;
                 if (otherWall.TopViewEdgesIntersected[0].OnLineSegment(endEdge.p1, endEdge.p2) || otherWall.TopViewEdgesIntersected[1].OnLineSegment(endEdge.p1, endEdge.p2) ||
                     otherWall.TopViewEdgesIntersected[2].OnLineSegment(endEdge.p1, endEdge.p2) || otherWall.TopViewEdgesIntersected[3].OnLineSegment(endEdge.p1, endEdge.p2))
@@ -109,9 +109,9 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
                 // The start corners are 0 and 3. Each is tested as a polygon point of otherWall
                 // and then on each of otherWall's four edges, in the order 0-1, 3-0, 2-3, 1-2.
-                if (otherWall.TopViewEdgesIntersected.IsPointOfPoly(wall.TopViewEdgesIntersected[0], hq))
+                if (otherWall.TopViewEdgesIntersected.IsPointOfPoly(wall.TopViewEdgesIntersected[0], Tolerance))
                     return true;
-                if (otherWall.TopViewEdgesIntersected.IsPointOfPoly(wall.TopViewEdgesIntersected[3], hq))
+                if (otherWall.TopViewEdgesIntersected.IsPointOfPoly(wall.TopViewEdgesIntersected[3], Tolerance))
                     return true;
                 if (wall.TopViewEdgesIntersected[0].OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1]))
                     return true;
@@ -337,9 +337,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                 // Finish end: the same steps as the start branch, using corners 1 and 2 and end
                 // edge 1-2. The side checks and corner pairings below are not all exact mirrors of
                 // the start branch, so change one branch together with the other.
-                if (otherWall.TopViewEdgesIntersected.IsPointOfPoly(wall.TopViewEdgesIntersected[1], hq))
+                if (otherWall.TopViewEdgesIntersected.IsPointOfPoly(wall.TopViewEdgesIntersected[1], Tolerance))
                     return true;
-                if (otherWall.TopViewEdgesIntersected.IsPointOfPoly(wall.TopViewEdgesIntersected[2], hq))
+                if (otherWall.TopViewEdgesIntersected.IsPointOfPoly(wall.TopViewEdgesIntersected[2], Tolerance))
                     return true;
                 if (wall.TopViewEdgesIntersected[1].OnLineSegment(otherWall.TopViewEdgesIntersected[0], otherWall.TopViewEdgesIntersected[1]))
                     return true;

@@ -151,9 +151,9 @@ namespace Brivelin.CyAEC.Elements.Wall
             else
             {
                 // With unequal thicknesses the walls must still be parallel, either way round,
-                // within the tolerance hq. Otherwise nothing is joined.
-                if (b0.Direction.NearEqual(b1.Direction, hq) ||
-                    b0.Direction.NearEqual(b1.Direction.Inverted(), hq))
+                // within the tolerance Tolerance. Otherwise nothing is joined.
+                if (b0.Direction.NearEqual(b1.Direction, Tolerance) ||
+                    b0.Direction.NearEqual(b1.Direction.Inverted(), Tolerance))
                 {
                     switch (xyl0)
                     {

@@ -97,9 +97,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 					return true;
 			}
 
-			// Directions equal or opposite within hq both count as parallel. Every other angle
+			// Directions equal or opposite within Tolerance both count as parallel. Every other angle
 			// goes to the perpendicular handler, not only right angles.
-			if (wallA.Direction.NearEqual(wallB.Direction, hq) || wallA.Direction.NearEqual(wallB.Direction.Inverted(), hq))
+			if (wallA.Direction.NearEqual(wallB.Direction, Tolerance) || wallA.Direction.NearEqual(wallB.Direction.Inverted(), Tolerance))
 			{
 				return Intersect_ParallelWalls(wallA, WallALocation, wallB, WallBLocation);
 			}
@@ -151,7 +151,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 		}
 
 		/// <summary>
-		/// True only when exactly one pair of points coincides within hq. Sharing an edge gives two
+		/// True only when exactly one pair of points coincides within Tolerance. Sharing an edge gives two
 		/// or more matches. Duplicate points in either polygon add extra matches, so they can turn
 		/// a single shared corner into false.
 		/// </summary>
@@ -163,7 +163,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			{
 				foreach (Vector2 p11 in p1.Points)
 				{
-					if (p00.NearEqual(p11, hq))
+					if (p00.NearEqual(p11, Tolerance))
 					{
 						count++;
 					}

@@ -133,10 +133,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 			if (r3.Type == Intersection2.LineIntersectionType.LinesCrossing)
 			{
 				r4 = Intersection2.IntersectionTwoLines(P2[0], P2[1], P1[2], P1[3]);
-				// hq is the tolerance passed to NearEqual; a perpendicular meeting or a hit at
+				// Tolerance is the tolerance passed to NearEqual; a perpendicular meeting or a hit at
 				// P1's corner counts as touching.
 				if (r4.Type == Intersection2.LineIntersectionType.LinePerpendicular ||
-					P1[2].NearEqual(r4.IntersectionPoint, hq) == true)
+					P1[2].NearEqual(r4.IntersectionPoint, Tolerance) == true)
 				{
 					return true;
 				}
@@ -152,7 +152,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			{
 				r4 = Intersection2.IntersectionTwoLines(P2[2], P2[3], P1[2], P1[3]);
 				if (r4.Type == Intersection2.LineIntersectionType.LinePerpendicular
-					|| P1[2].NearEqual(r4.IntersectionPoint, hq))
+					|| P1[2].NearEqual(r4.IntersectionPoint, Tolerance))
 				{
 					return true;
 				}
@@ -168,7 +168,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			{
 				r4 = Intersection2.IntersectionTwoLines(P2[2], P2[3], P1[0], P1[1]);
 				if (r4.Type == Intersection2.LineIntersectionType.LinePerpendicular
-					|| P1[1].NearEqual(r4.IntersectionPoint, hq))
+					|| P1[1].NearEqual(r4.IntersectionPoint, Tolerance))
 				{
 					return true;
 				}
@@ -184,7 +184,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			{
 				r4 = Intersection2.IntersectionTwoLines(P2[0], P2[1], P1[0], P1[1]);
 				if (r4.Type == Intersection2.LineIntersectionType.LinePerpendicular
-					|| P1[1].NearEqual(r4.IntersectionPoint, hq))
+					|| P1[1].NearEqual(r4.IntersectionPoint, Tolerance))
 				{
 					return true;
 				}
@@ -284,15 +284,15 @@ namespace Brivelin.CyAEC.Elements.Wall
 					// 分割壁が分割元の壁を超えていた場合は、スタートまたはエンドと重なったと判定する。
 					Line2 l2t = new Line2(w1.CenterLine);
 					Line2 l2s = new Line2(w2.CenterLine);
-					if (l2t.p1.OnLineSegment(l2s.p1, l2s.p2, true, hq) == true
-						|| l2t.p1.OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], true, hq) == true
-						|| l2t.p1.OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], true, hq) == true)
+					if (l2t.p1.OnLineSegment(l2s.p1, l2s.p2, true, Tolerance) == true
+						|| l2t.p1.OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], true, Tolerance) == true
+						|| l2t.p1.OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], true, Tolerance) == true)
 					{
 						return IntersectionLocation.Beginning;
 					}
-					if (l2t.p2.OnLineSegment(l2s.p1, l2s.p2, true, hq) == true
-						|| l2t.p2.OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], true, hq) == true
-						|| l2t.p2.OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], true, hq) == true)
+					if (l2t.p2.OnLineSegment(l2s.p1, l2s.p2, true, Tolerance) == true
+						|| l2t.p2.OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], true, Tolerance) == true
+						|| l2t.p2.OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], true, Tolerance) == true)
 					{
 						return IntersectionLocation.End;
 					}
@@ -306,15 +306,15 @@ namespace Brivelin.CyAEC.Elements.Wall
 				// 分割壁2が分割元を超えていれば topという位置判定値は良い結果である。
 				Line2 l1t = new Line2(w1.CenterLine);
 				Line2 l1s = new Line2(w2.CenterLine);
-				if (l1s.p1.OnLineSegment(l1t.p1, l1t.p2, false, hq) == true
-					|| l1s.p1.OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, hq) == true
-					|| l1s.p1.OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, hq) == true)
+				if (l1s.p1.OnLineSegment(l1t.p1, l1t.p2, false, Tolerance) == true
+					|| l1s.p1.OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, Tolerance) == true
+					|| l1s.p1.OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, Tolerance) == true)
 				{
 					return IntersectionLocation.Between;
 				}
-				if (l1s.p2.OnLineSegment(l1t.p1, l1t.p2, false, hq) == true
-					|| l1s.p2.OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, hq) == true
-					|| l1s.p2.OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, hq) == true)
+				if (l1s.p2.OnLineSegment(l1t.p1, l1t.p2, false, Tolerance) == true
+					|| l1s.p2.OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, Tolerance) == true
+					|| l1s.p2.OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, Tolerance) == true)
 				{
 					return IntersectionLocation.Between;
 				}
@@ -379,22 +379,22 @@ namespace Brivelin.CyAEC.Elements.Wall
 					return true;
 				}
 				// Any start corner of either outline of the wall meeting a corner of the parent's
-				// intersected outline within hq counts as an overlap.
+				// intersected outline within Tolerance counts as an overlap.
 				for (int I = 0; I < 4; I++)
 				{
-					if (wall.TopViewEdges[0].NearEqual(parentWall.TopViewEdgesIntersected[I], hq) == true)
+					if (wall.TopViewEdges[0].NearEqual(parentWall.TopViewEdgesIntersected[I], Tolerance) == true)
 					{
 						return true;
 					}
-					if (wall.TopViewEdges[3].NearEqual(parentWall.TopViewEdgesIntersected[I], hq) == true)
+					if (wall.TopViewEdges[3].NearEqual(parentWall.TopViewEdgesIntersected[I], Tolerance) == true)
 					{
 						return true;
 					}
-					if (wall.TopViewEdgesIntersected[0].NearEqual(parentWall.TopViewEdgesIntersected[I], hq) == true)
+					if (wall.TopViewEdgesIntersected[0].NearEqual(parentWall.TopViewEdgesIntersected[I], Tolerance) == true)
 					{
 						return true;
 					}
-					if (wall.TopViewEdgesIntersected[3].NearEqual(parentWall.TopViewEdgesIntersected[I], hq) == true)
+					if (wall.TopViewEdgesIntersected[3].NearEqual(parentWall.TopViewEdgesIntersected[I], Tolerance) == true)
 					{
 						return true;
 					}
@@ -505,19 +505,19 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				for (int I = 0; I < 4; I++)
 				{
-					if (wall.TopViewEdges[1].NearEqual(parentWall.TopViewEdgesIntersected[I], hq) == true)
+					if (wall.TopViewEdges[1].NearEqual(parentWall.TopViewEdgesIntersected[I], Tolerance) == true)
 					{
 						return true;
 					}
-					if (wall.TopViewEdges[2].NearEqual(parentWall.TopViewEdgesIntersected[I], hq) == true)
+					if (wall.TopViewEdges[2].NearEqual(parentWall.TopViewEdgesIntersected[I], Tolerance) == true)
 					{
 						return true;
 					}
-					if (wall.TopViewEdgesIntersected[1].NearEqual(parentWall.TopViewEdgesIntersected[I], hq) == true)
+					if (wall.TopViewEdgesIntersected[1].NearEqual(parentWall.TopViewEdgesIntersected[I], Tolerance) == true)
 					{
 						return true;
 					}
-					if (wall.TopViewEdgesIntersected[2].NearEqual(parentWall.TopViewEdgesIntersected[I], hq) == true)
+					if (wall.TopViewEdgesIntersected[2].NearEqual(parentWall.TopViewEdgesIntersected[I], Tolerance) == true)
 					{
 						return true;
 					}

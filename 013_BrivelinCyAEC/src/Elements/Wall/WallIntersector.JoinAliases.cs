@@ -86,7 +86,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 		{
 			if (location == IntersectionLocation.Between || otherLocation == IntersectionLocation.Between || location == IntersectionLocation.None || otherLocation == IntersectionLocation.None)
 				return false;
-			if (!wall.Direction.NearEqual(other.Direction, hq) && !wall.Direction.NearEqual(other.Direction.Inverted(), hq))
+			if (!wall.Direction.NearEqual(other.Direction, Tolerance) && !wall.Direction.NearEqual(other.Direction.Inverted(), Tolerance))
 				return false;
 			MakeSquareCorners(wall, location);
 			MakeSquareCorners(other, otherLocation);
@@ -124,7 +124,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 		private static void removeUnused(WallSegmentList segments, WallSegment face)
 		{
 			for (int i = segments.Count - 1; i >= 0; i--)
-				if (segments[i].p1.OnLineSegment(face.p1, face.p2, hq) && segments[i].p2.OnLineSegment(face.p1, face.p2, hq))
+				if (segments[i].p1.OnLineSegment(face.p1, face.p2, Tolerance) && segments[i].p2.OnLineSegment(face.p1, face.p2, Tolerance))
 					segments.RemoveAt(i);
 		}
 
@@ -132,7 +132,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 		internal static void RemovePunctiformSegments(WallSegmentList segments)
 		{
 			for (int i = segments.Count - 1; i >= 0; i--)
-				if (segments[i].p1.NearEqual(segments[i].p2, hq))
+				if (segments[i].p1.NearEqual(segments[i].p2, Tolerance))
 					segments.RemoveAt(i);
 		}
 

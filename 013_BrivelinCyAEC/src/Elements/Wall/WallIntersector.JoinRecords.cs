@@ -209,7 +209,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			}
 			// Exactly one corner of an end of other lies inside poly. The crossing is accepted
 			// only when the intersection on other's far side does not coincide with the adjacent
-			// corner of poly within tolerance hq. That corner match is treated as a touch, not a
+			// corner of poly within tolerance Tolerance. That corner match is treated as a touch, not a
 			// crossing. The four blocks below repeat this for each corner of other with matching
 			// edges and corners.
 			if (poly.IsPointInside(other[0], false, true) && !poly.IsPointInside(other[3], false, true))
@@ -217,14 +217,14 @@ namespace Brivelin.CyAEC.Elements.Wall
 				lineIntersectionResult = Intersection2.IntersectionTwoLines(other[0], other[1], poly[0], poly[1]);
 				lineIntersectionResult2 = Intersection2.IntersectionTwoLines(other[3], other[0], poly[0], poly[1]);
 				lineIntersectionResult3 = Intersection2.IntersectionTwoLines(other[2], other[3], poly[0], poly[1]);
-				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[1].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.hq))
+				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[1].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.Tolerance))
 				{
 					return true;
 				}
 				lineIntersectionResult = Intersection2.IntersectionTwoLines(other[0], other[1], poly[2], poly[3]);
 				lineIntersectionResult2 = Intersection2.IntersectionTwoLines(other[3], other[0], poly[2], poly[3]);
 				lineIntersectionResult3 = Intersection2.IntersectionTwoLines(other[2], other[3], poly[2], poly[3]);
-				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[3].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.hq))
+				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[3].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.Tolerance))
 				{
 					return true;
 				}
@@ -234,14 +234,14 @@ namespace Brivelin.CyAEC.Elements.Wall
 				lineIntersectionResult = Intersection2.IntersectionTwoLines(other[0], other[1], poly[0], poly[1]);
 				lineIntersectionResult2 = Intersection2.IntersectionTwoLines(other[1], other[2], poly[0], poly[1]);
 				lineIntersectionResult3 = Intersection2.IntersectionTwoLines(other[2], other[3], poly[0], poly[1]);
-				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[0].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.hq))
+				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[0].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.Tolerance))
 				{
 					return true;
 				}
 				lineIntersectionResult = Intersection2.IntersectionTwoLines(other[0], other[1], poly[2], poly[3]);
 				lineIntersectionResult2 = Intersection2.IntersectionTwoLines(other[1], other[2], poly[2], poly[3]);
 				lineIntersectionResult3 = Intersection2.IntersectionTwoLines(other[2], other[3], poly[2], poly[3]);
-				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[2].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.hq))
+				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[2].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.Tolerance))
 				{
 					return true;
 				}
@@ -251,14 +251,14 @@ namespace Brivelin.CyAEC.Elements.Wall
 				lineIntersectionResult = Intersection2.IntersectionTwoLines(other[1], other[2], poly[0], poly[1]);
 				lineIntersectionResult2 = Intersection2.IntersectionTwoLines(other[2], other[3], poly[0], poly[1]);
 				lineIntersectionResult3 = Intersection2.IntersectionTwoLines(other[0], other[1], poly[0], poly[1]);
-				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[1].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.hq))
+				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[1].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.Tolerance))
 				{
 					return true;
 				}
 				lineIntersectionResult = Intersection2.IntersectionTwoLines(other[1], other[2], poly[2], poly[3]);
 				lineIntersectionResult2 = Intersection2.IntersectionTwoLines(other[2], other[3], poly[2], poly[3]);
 				lineIntersectionResult3 = Intersection2.IntersectionTwoLines(other[0], other[1], poly[2], poly[3]);
-				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[3].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.hq))
+				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[3].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.Tolerance))
 				{
 					return true;
 				}
@@ -268,14 +268,14 @@ namespace Brivelin.CyAEC.Elements.Wall
 				lineIntersectionResult = Intersection2.IntersectionTwoLines(other[2], other[3], poly[0], poly[1]);
 				lineIntersectionResult2 = Intersection2.IntersectionTwoLines(other[3], other[0], poly[0], poly[1]);
 				lineIntersectionResult3 = Intersection2.IntersectionTwoLines(other[0], other[1], poly[0], poly[1]);
-				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[0].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.hq))
+				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[0].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.Tolerance))
 				{
 					return true;
 				}
 				lineIntersectionResult = Intersection2.IntersectionTwoLines(other[2], other[3], poly[2], poly[3]);
 				lineIntersectionResult2 = Intersection2.IntersectionTwoLines(other[3], other[0], poly[2], poly[3]);
 				lineIntersectionResult3 = Intersection2.IntersectionTwoLines(other[0], other[1], poly[2], poly[3]);
-				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[2].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.hq))
+				if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment && lineIntersectionResult3.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment && !poly[2].NearEqual(lineIntersectionResult3.IntersectionPoint, WallIntersector.Tolerance))
 				{
 					return true;
 				}
@@ -374,9 +374,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 			if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment)
 			{
 				lineIntersectionResult2 = Intersection2.IntersectionTwoLines(other[0], other[1], poly[0], poly[1]);
-				// A hit within poly's side, or one landing on poly[0] or poly[3] within hq, counts
+				// A hit within poly's side, or one landing on poly[0] or poly[3] within Tolerance, counts
 				// as an end join.
-				if (lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment || poly[0].NearEqual(lineIntersectionResult2.IntersectionPoint, WallIntersector.hq))
+				if (lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment || poly[0].NearEqual(lineIntersectionResult2.IntersectionPoint, WallIntersector.Tolerance))
 				{
 					return true;
 				}
@@ -389,7 +389,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment)
 			{
 				lineIntersectionResult2 = Intersection2.IntersectionTwoLines(other[2], other[3], poly[0], poly[1]);
-				if (lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment || poly[0].NearEqual(lineIntersectionResult2.IntersectionPoint, WallIntersector.hq))
+				if (lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment || poly[0].NearEqual(lineIntersectionResult2.IntersectionPoint, WallIntersector.Tolerance))
 				{
 					return true;
 				}
@@ -402,7 +402,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment)
 			{
 				lineIntersectionResult2 = Intersection2.IntersectionTwoLines(other[2], other[3], poly[2], poly[3]);
-				if (lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment || poly[3].NearEqual(lineIntersectionResult2.IntersectionPoint, WallIntersector.hq))
+				if (lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment || poly[3].NearEqual(lineIntersectionResult2.IntersectionPoint, WallIntersector.Tolerance))
 				{
 					return true;
 				}
@@ -415,7 +415,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			if (lineIntersectionResult.Type == Intersection2.LineIntersectionType.ContainedInFirstSegment)
 			{
 				lineIntersectionResult2 = Intersection2.IntersectionTwoLines(other[0], other[1], poly[2], poly[3]);
-				if (lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment || poly[3].NearEqual(lineIntersectionResult2.IntersectionPoint, WallIntersector.hq))
+				if (lineIntersectionResult2.Type == Intersection2.LineIntersectionType.ContainedInSecondSegment || poly[3].NearEqual(lineIntersectionResult2.IntersectionPoint, WallIntersector.Tolerance))
 				{
 					return true;
 				}

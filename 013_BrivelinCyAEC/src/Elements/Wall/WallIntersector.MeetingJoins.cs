@@ -85,8 +85,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                 }
             }
             Vector2 intersection = new Vector2();
-            // Walls count as parallel when their directions match within hq, in either sense.
-            bool parallel = wall.Direction.NearEqual(other.Direction, hq) || wall.Direction.NearEqual(other.Direction.Inverted(), hq);
+            // Walls count as parallel when their directions match within Tolerance, in either sense.
+            bool parallel = wall.Direction.NearEqual(other.Direction, Tolerance) || wall.Direction.NearEqual(other.Direction.Inverted(), Tolerance);
             Line2 boundary = null;
             WallSegment divided = null;
             switch (wallLocation)

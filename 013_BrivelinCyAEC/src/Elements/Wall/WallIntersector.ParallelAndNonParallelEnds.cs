@@ -7,7 +7,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 	{
 		/// <summary>
 		/// Returns true only when the two walls are parallel (same or opposite direction within the
-		/// tolerance WallIntersector.hq) and every containment check on the meeting corners passes;
+		/// tolerance WallIntersector.Tolerance) and every containment check on the meeting corners passes;
 		/// in that case the matching side segments have been reshaped and relinked. Returns false
 		/// without changing anything when any check fails, so callers can fall back to IntersectNonParallelEnds.
 		/// </summary>
@@ -16,9 +16,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 			// Opposite directions are accepted as parallel too, because walls that meet at their
 			// ends may have been drawn in opposite senses. Dropping the Inverted() test would
 			// reject every end-to-end pair drawn head to head.
-			if (!firstWall.Direction.NearEqual(secondWall.Direction, WallIntersector.hq))
+			if (!firstWall.Direction.NearEqual(secondWall.Direction, WallIntersector.Tolerance))
 			{
-				if (!firstWall.Direction.NearEqual(secondWall.Direction.Inverted(), WallIntersector.hq))
+				if (!firstWall.Direction.NearEqual(secondWall.Direction.Inverted(), WallIntersector.Tolerance))
 				{
 					return false;
 				}

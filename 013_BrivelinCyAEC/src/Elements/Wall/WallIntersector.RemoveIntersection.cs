@@ -29,8 +29,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 					// Important!! Otherwise won't work!
 					// Parallel line has to be treated
 					Vector2 wDir = new Vector2(w.WallSide.Owner.Direction);
-					if(currentDir.NearEqual(wDir, hq) || 
-						currentDir.NearEqual(wDir.Inverted(), hq))
+					if(currentDir.NearEqual(wDir, Tolerance) || 
+						currentDir.NearEqual(wDir.Inverted(), Tolerance))
 					{
 						// Applies only to parallel or antiparallel walls. w ending where current
 						// starts, or current ending where w starts, means the two faces already
@@ -204,7 +204,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			bool found = false;
 			Vector2 wDir = new Vector2(w.Direction);
 			Vector2 checkDir = new Vector2(check.Direction);
-			if(wDir.NearEqual(checkDir, hq) || wDir.NearEqual(checkDir.Inverted(), hq))
+			if(wDir.NearEqual(checkDir, Tolerance) || wDir.NearEqual(checkDir.Inverted(), Tolerance))
 			{
 				found = true;
 				// Corner pairs 0/3 and 1/2 look like the two end edges. A match in any of the four
@@ -363,7 +363,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 				Vector2 vDir = new Vector2(v.Direction);
 				// For parallel walls, w's side 1 is kept. Side 3 and all of v's caps are still
 				// tested.
-				if(!wDir.NearEqual(vDir, hq) && !wDir.NearEqual(vDir.Inverted(), hq))
+				if(!wDir.NearEqual(vDir, Tolerance) && !wDir.NearEqual(vDir.Inverted(), Tolerance))
 				{
 					foreach(WallSegment s in w.WallSides[1].Segments)
 					{
@@ -515,9 +515,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 								// The new corner has to lie beyond s0.p1 in the direction away
 								// from s0.p2, and beyond s1.p1 in s1's own direction. Otherwise
 								// moving the ends would reverse a segment.
-								if (result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, hq))
+								if (result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, Tolerance))
 								{
-									if (result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, hq))
+									if (result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, Tolerance))
 									{
 										// Both ends are moved onto the corner, then the two are
 										// passed to the segment overload (end-to-start order) to
@@ -549,9 +549,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							if (CheckIntersectionAtExteriorSide(result.IntersectionPoint, cols))
 							{
-								if (result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, hq))
+								if (result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, Tolerance))
 								{
-									if (result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, hq))
+									if (result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, Tolerance))
 									{
 										s0.p1.CopyValuesFrom(result.IntersectionPoint);
 										s1.p2.CopyValuesFrom(result.IntersectionPoint);
@@ -583,9 +583,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							if(CheckIntersectionAtExteriorSide(result.IntersectionPoint, cols))
 							{
-								if(result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, hq))
+								if(result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, Tolerance))
 								{
-									if(result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, hq))
+									if(result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, Tolerance))
 									{
 										s0.p1.CopyValuesFrom(result.IntersectionPoint);
 										s1.p2.CopyValuesFrom(result.IntersectionPoint);
@@ -614,9 +614,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							if(CheckIntersectionAtExteriorSide(result.IntersectionPoint, cols))
 							{
-								if(result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, hq))
+								if(result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, Tolerance))
 								{
-									if(result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, hq))
+									if(result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, Tolerance))
 									{
 										s0.p1.CopyValuesFrom(result.IntersectionPoint);
 										s1.p2.CopyValuesFrom(result.IntersectionPoint);
@@ -653,8 +653,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 								// s0.p1 is still the start point here, while startDir points
 								// toward p2. For the corner to lie beyond p2, startDir has to
 								// match the direction from p1.
-								if (result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, hq) &&
-									result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, hq))
+								if (result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, Tolerance) &&
+									result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, Tolerance))
 								{
 									s0.p2.CopyValuesFrom(result.IntersectionPoint);
 									s1.p1.CopyValuesFrom(result.IntersectionPoint);
@@ -682,9 +682,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							if(CheckIntersectionAtExteriorSide(result.IntersectionPoint, cols))
 							{
-								if(result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, hq))
+								if(result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, Tolerance))
 								{
-									if(result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, hq))
+									if(result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, Tolerance))
 									{
 										s0.p2.CopyValuesFrom(result.IntersectionPoint);
 										s1.p1.CopyValuesFrom(result.IntersectionPoint);
@@ -715,8 +715,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							if(CheckIntersectionAtExteriorSide(result.IntersectionPoint, cols))
 							{
-								if(result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, hq) &&
-									result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, hq)	)
+								if(result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, Tolerance) &&
+									result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, Tolerance)	)
 								{
 									s0.p2.CopyValuesFrom(result.IntersectionPoint);
 									s1.p1.CopyValuesFrom(result.IntersectionPoint);
@@ -744,9 +744,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							if(CheckIntersectionAtExteriorSide(result.IntersectionPoint, cols))
 							{
-								if(result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, hq))
+								if(result.IntersectionPoint.SubtractNormalized(s0.p1).NearEqual(startDir, Tolerance))
 								{
-									if(result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, hq))
+									if(result.IntersectionPoint.SubtractNormalized(s1.p1).NearEqual(endDir, Tolerance))
 									{
 										s0.p2.CopyValuesFrom(result.IntersectionPoint);
 										s1.p1.CopyValuesFrom(result.IntersectionPoint);

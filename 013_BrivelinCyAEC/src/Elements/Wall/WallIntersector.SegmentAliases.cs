@@ -75,11 +75,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 		{
 			if (previous == null || next == null)
 				return false;
-			if (!previous.p2.NearEqual(next.p1, hq))
+			if (!previous.p2.NearEqual(next.p1, Tolerance))
 			{
-				if (next.OnLineSegment(previous.p2, hq))
+				if (next.OnLineSegment(previous.p2, Tolerance))
 					next.p1.CopyValuesFrom(previous.p2);
-				else if (previous.OnLineSegment(next.p1, hq))
+				else if (previous.OnLineSegment(next.p1, Tolerance))
 					previous.p2.CopyValuesFrom(next.p1);
 			}
 			LinkSegments(previous, next);
@@ -119,7 +119,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 				return null;
 			for (int i = 0; i < 4; i++)
 				foreach (WallSegment candidate in wall.WallSides[i].Segments)
-					if (candidate != segment && candidate.p1.NearEqual(segment.p2, hq))
+					if (candidate != segment && candidate.p1.NearEqual(segment.p2, Tolerance))
 						return candidate;
 			return null;
 		}

@@ -21,7 +21,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			Vector2 otherDirection = new Vector2(other.Direction);
 			// Parallel and antiparallel walls have no single crossing point, so no join is tried
 			// for them.
-			if (direction.NearEqual(otherDirection, hq) || direction.NearEqual(otherDirection.Inverted(), hq))
+			if (direction.NearEqual(otherDirection, Tolerance) || direction.NearEqual(otherDirection.Inverted(), Tolerance))
 			{
 				return false;
 			}
@@ -37,11 +37,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 				WallSegment oppositeEnd = abm(wall, oppositeSideIndex, false);
 				// Tests whether the side's start lies on the other wall's face between corners 1
 				// and 2, or on corner 1 itself.
-				if (sideStart.p1.OnLineSegment(other.TopViewEdgesIntersected[1], other.TopViewEdgesIntersected[2], hq) || sideStart.p1.NearEqual(other.TopViewEdgesIntersected[1], hq))
+				if (sideStart.p1.OnLineSegment(other.TopViewEdgesIntersected[1], other.TopViewEdgesIntersected[2], Tolerance) || sideStart.p1.NearEqual(other.TopViewEdgesIntersected[1], Tolerance))
 				{
 					// Skips the case where the side already ends at corner 1 or starts on corner 2.
 					// Joining there would make a zero-length corner.
-					if (!(sideStart.p2.NearEqual(other.TopViewEdgesIntersected[1], hq) | sideStart.p1.NearEqual(other.TopViewEdgesIntersected[2], hq)))
+					if (!(sideStart.p2.NearEqual(other.TopViewEdgesIntersected[1], Tolerance) | sideStart.p1.NearEqual(other.TopViewEdgesIntersected[2], Tolerance)))
 					{
 						WallSegment otherSide0Last = abm(other, 0, false);
 						WallSegment otherSide2First = abm(other, 2, true);
@@ -74,9 +74,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				// Same join against the face between corners 3 and 0, with the other wall's sides
 				// 2 and 0 swapped.
-				if (sideStart.p1.OnLineSegment(other.TopViewEdgesIntersected[3], other.TopViewEdgesIntersected[0], hq) || sideStart.p1.NearEqual(other.TopViewEdgesIntersected[3], hq))
+				if (sideStart.p1.OnLineSegment(other.TopViewEdgesIntersected[3], other.TopViewEdgesIntersected[0], Tolerance) || sideStart.p1.NearEqual(other.TopViewEdgesIntersected[3], Tolerance))
 				{
-					if (!(sideStart.p1.NearEqual(other.TopViewEdgesIntersected[0], hq) | sideStart.p2.NearEqual(other.TopViewEdgesIntersected[3], hq)))
+					if (!(sideStart.p1.NearEqual(other.TopViewEdgesIntersected[0], Tolerance) | sideStart.p2.NearEqual(other.TopViewEdgesIntersected[3], Tolerance)))
 					{
 						WallSegment otherSide2Last = abm(other, 2, false);
 						WallSegment otherSide0First = abm(other, 0, true);
@@ -111,9 +111,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				WallSegment sideEnd = abm(wall, sideIndex, false);
 				WallSegment oppositeStart = abm(wall, oppositeSideIndex, true);
-				if (sideEnd.p2.OnLineSegment(other.TopViewEdgesIntersected[1], other.TopViewEdgesIntersected[2], hq) || sideEnd.p2.NearEqual(other.TopViewEdgesIntersected[2], hq))
+				if (sideEnd.p2.OnLineSegment(other.TopViewEdgesIntersected[1], other.TopViewEdgesIntersected[2], Tolerance) || sideEnd.p2.NearEqual(other.TopViewEdgesIntersected[2], Tolerance))
 				{
-					if (!(sideEnd.p2.NearEqual(other.TopViewEdgesIntersected[1], hq) | sideEnd.p1.NearEqual(other.TopViewEdgesIntersected[2], hq)))
+					if (!(sideEnd.p2.NearEqual(other.TopViewEdgesIntersected[1], Tolerance) | sideEnd.p1.NearEqual(other.TopViewEdgesIntersected[2], Tolerance)))
 					{
 						WallSegment otherSide2First = abm(other, 2, true);
 						WallSegment otherSide0Last = abm(other, 0, false);
@@ -139,9 +139,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 						}
 					}
 				}
-				if (sideEnd.p2.OnLineSegment(other.TopViewEdgesIntersected[3], other.TopViewEdgesIntersected[0], hq) || sideEnd.p2.NearEqual(other.TopViewEdgesIntersected[0], hq))
+				if (sideEnd.p2.OnLineSegment(other.TopViewEdgesIntersected[3], other.TopViewEdgesIntersected[0], Tolerance) || sideEnd.p2.NearEqual(other.TopViewEdgesIntersected[0], Tolerance))
 				{
-					if (!(sideEnd.p2.NearEqual(other.TopViewEdgesIntersected[3], hq) | sideEnd.p1.NearEqual(other.TopViewEdgesIntersected[0], hq)))
+					if (!(sideEnd.p2.NearEqual(other.TopViewEdgesIntersected[3], Tolerance) | sideEnd.p1.NearEqual(other.TopViewEdgesIntersected[0], Tolerance)))
 					{
 						WallSegment otherSide0First = abm(other, 0, true);
 						WallSegment otherSide2Last = abm(other, 2, false);
@@ -210,7 +210,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			bool result = false;
 			Vector2 direction = new Vector2(wall.Direction);
 			Vector2 otherDirection = new Vector2(other.Direction);
-			if (direction.NearEqual(otherDirection, hq) || direction.NearEqual(otherDirection.Inverted(), hq))
+			if (direction.NearEqual(otherDirection, Tolerance) || direction.NearEqual(otherDirection.Inverted(), Tolerance))
 			{
 				return false;
 			}
@@ -344,7 +344,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 										// toward p2, it lies behind p1, so p1 moves out to it.
 										// Otherwise the last segment of side 2 is tried and its p2
 										// is moved.
-										if (!frontEdge.p2.SubtractNormalized(frontEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(frontEdge.p1), hq))
+										if (!frontEdge.p2.SubtractNormalized(frontEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(frontEdge.p1), Tolerance))
 										{
 											frontEdge.p1.CopyValuesFrom(crossIntersection.IntersectionPoint);
 											oppositeEnd.p2.CopyValuesFrom(crossIntersection.IntersectionPoint);
@@ -364,7 +364,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 										crossIntersection = Intersection2.IntersectionTwoLines(oppositeEnd.p1, oppositeEnd.p2, frontEdge.p1, frontEdge.p2);
 										// The last-segment case needs a clean crossing that lies
 										// ahead of p1. Anything else ends the search with no trim.
-										if (!(crossIntersection.Hit && crossIntersection.Type == Intersection2.LineIntersectionType.CrossIntersection && frontEdge.p2.SubtractNormalized(frontEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(frontEdge.p1), hq)))
+										if (!(crossIntersection.Hit && crossIntersection.Type == Intersection2.LineIntersectionType.CrossIntersection && frontEdge.p2.SubtractNormalized(frontEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(frontEdge.p1), Tolerance)))
 										{
 											break;
 										}
@@ -389,7 +389,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 									{
 										break;
 									}
-									if (!backEdge.p2.SubtractNormalized(backEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(backEdge.p1), hq))
+									if (!backEdge.p2.SubtractNormalized(backEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(backEdge.p1), Tolerance))
 									{
 										backEdge.p1.CopyValuesFrom(crossIntersection.IntersectionPoint);
 										oppositeEnd.p2.CopyValuesFrom(crossIntersection.IntersectionPoint);
@@ -407,7 +407,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 									}
 									backEdge = abm(other, 0, false);
 									crossIntersection = Intersection2.IntersectionTwoLines(oppositeEnd.p1, oppositeEnd.p2, backEdge.p1, backEdge.p2);
-									if (!(crossIntersection.Hit && crossIntersection.Type == Intersection2.LineIntersectionType.CrossIntersection && backEdge.p2.SubtractNormalized(backEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(backEdge.p1), hq)))
+									if (!(crossIntersection.Hit && crossIntersection.Type == Intersection2.LineIntersectionType.CrossIntersection && backEdge.p2.SubtractNormalized(backEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(backEdge.p1), Tolerance)))
 									{
 										break;
 									}
@@ -535,7 +535,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 										{
 											break;
 										}
-										if (!frontEdge.p2.SubtractNormalized(frontEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(frontEdge.p1), hq))
+										if (!frontEdge.p2.SubtractNormalized(frontEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(frontEdge.p1), Tolerance))
 										{
 											frontEdge.p1.CopyValuesFrom(crossIntersection.IntersectionPoint);
 											oppositeStart.p1.CopyValuesFrom(crossIntersection.IntersectionPoint);
@@ -552,7 +552,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 										}
 										frontEdge = abm(other, 2, false);
 										crossIntersection = Intersection2.IntersectionTwoLines(oppositeStart.p1, oppositeStart.p2, frontEdge.p1, frontEdge.p2);
-										if (!(crossIntersection.Hit && crossIntersection.Type == Intersection2.LineIntersectionType.CrossIntersection && frontEdge.p2.SubtractNormalized(frontEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(frontEdge.p1), hq)))
+										if (!(crossIntersection.Hit && crossIntersection.Type == Intersection2.LineIntersectionType.CrossIntersection && frontEdge.p2.SubtractNormalized(frontEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(frontEdge.p1), Tolerance)))
 										{
 											break;
 										}
@@ -578,7 +578,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 									{
 										break;
 									}
-									if (!backEdge.p2.SubtractNormalized(backEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(backEdge.p1), hq))
+									if (!backEdge.p2.SubtractNormalized(backEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(backEdge.p1), Tolerance))
 									{
 										backEdge.p1.CopyValuesFrom(crossIntersection.IntersectionPoint);
 										oppositeStart.p1.CopyValuesFrom(crossIntersection.IntersectionPoint);
@@ -595,7 +595,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 									}
 									backEdge = abm(other, 0, false);
 									crossIntersection = Intersection2.IntersectionTwoLines(oppositeStart.p1, oppositeStart.p2, backEdge.p1, backEdge.p2);
-									if (!(crossIntersection.Hit && crossIntersection.Type == Intersection2.LineIntersectionType.CrossIntersection && backEdge.p2.SubtractNormalized(backEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(backEdge.p1), hq)))
+									if (!(crossIntersection.Hit && crossIntersection.Type == Intersection2.LineIntersectionType.CrossIntersection && backEdge.p2.SubtractNormalized(backEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(backEdge.p1), Tolerance)))
 									{
 										break;
 									}

@@ -42,12 +42,12 @@ namespace Brivelin.CyAEC.Elements.Wall
                         // corner 3 on each wall.
                         case IntersectionLocation.Beginning:
                             //this edge adjacent to other Wall solid beginning edge 
-                            if (w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, hq))
+                            if (w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, Tolerance))
                             {
                                 // The check runs both ways. w1's corner must lie on w2's cap and
                                 // w2's corner must lie on w1's cap, so a cap that only touches the
                                 // other cap's line beyond its extent is not taken as a join.
-                                if (w2.TopViewEdgesIntersected[0].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[3], false, hq))
+                                if (w2.TopViewEdgesIntersected[0].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[3], false, Tolerance))
                                 {
                                     // The first argument to addWallJointSegment is kept the same
                                     // way in every case below. Swapping the two arguments changes
@@ -68,9 +68,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                             }
 
                             //other edge cross with the beginngin edge
-                            if (w1.TopViewEdgesIntersected[3].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, hq))
+                            if (w1.TopViewEdgesIntersected[3].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, Tolerance))
                             {
-                                if (w2.TopViewEdgesIntersected[3].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[3], false, hq))
+                                if (w2.TopViewEdgesIntersected[3].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[3], false, Tolerance))
                                 {
                                     // getWallSegment is called here without the third argument,
                                     // while other calls pass true. Keep each call's flag exactly
@@ -94,9 +94,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                         // tested against w2 change from 0..3 to 1..2.
                         case IntersectionLocation.End:
                             //this edge adjacent to other Wall solid end edge 
-                            if (w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, hq))
+                            if (w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, Tolerance))
                             {
-                                if (w2.TopViewEdgesIntersected[2].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[3], false, hq))
+                                if (w2.TopViewEdgesIntersected[2].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[3], false, Tolerance))
                                 {
                                     seg1st = getWallSegment(w1, 0, true);
                                     segOtrWall = getWallSegment(w2, 1, true);
@@ -112,9 +112,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                             }
 
                             //other edge cross with the beginngin edge
-                            if (w1.TopViewEdgesIntersected[3].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, hq))
+                            if (w1.TopViewEdgesIntersected[3].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, Tolerance))
                             {
-                                if (w2.TopViewEdgesIntersected[1].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[3], false, hq))
+                                if (w2.TopViewEdgesIntersected[1].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[3], false, Tolerance))
                                 {
                                     seg4th = getWallSegment(w1, 3, true);
                                     newsegCurWall = getWallSegment(w2, 0);
@@ -139,9 +139,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                     {
                         case IntersectionLocation.Beginning:
                             //this edge adjacent to other Wall solid beginning edge 
-                            if (w1.TopViewEdgesIntersected[1].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, hq))
+                            if (w1.TopViewEdgesIntersected[1].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, Tolerance))
                             {
-                                if (w2.TopViewEdgesIntersected[3].OnLineSegment(w1.TopViewEdgesIntersected[1], w1.TopViewEdgesIntersected[2], false, hq))
+                                if (w2.TopViewEdgesIntersected[3].OnLineSegment(w1.TopViewEdgesIntersected[1], w1.TopViewEdgesIntersected[2], false, Tolerance))
                                 {
                                     seg1st = getWallSegment(w1, 0);
                                     segOtrWall = getWallSegment(w2, 3, true);
@@ -158,9 +158,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                             }
 
                             //other edge cross with the beginnig edge
-                            if (w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, hq))
+                            if (w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, Tolerance))
                             {
-                                if (w2.TopViewEdgesIntersected[0].OnLineSegment(w1.TopViewEdgesIntersected[1], w1.TopViewEdgesIntersected[2], false, hq))
+                                if (w2.TopViewEdgesIntersected[0].OnLineSegment(w1.TopViewEdgesIntersected[1], w1.TopViewEdgesIntersected[2], false, Tolerance))
                                 {
                                     seg2nd = getWallSegment(w1, 1, true);
                                     segOtrWall = getWallSegment(w2, 0, true);
@@ -180,9 +180,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                         // Both walls meet at their end caps, which run from corner 1 to corner 2.
                         case IntersectionLocation.End:
                             //this edge adjacent to other Wall solid end edge 
-                            if (w1.TopViewEdgesIntersected[1].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, hq))
+                            if (w1.TopViewEdgesIntersected[1].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, Tolerance))
                             {
-                                if (w2.TopViewEdgesIntersected[1].OnLineSegment(w1.TopViewEdgesIntersected[1], w1.TopViewEdgesIntersected[2], false, hq))
+                                if (w2.TopViewEdgesIntersected[1].OnLineSegment(w1.TopViewEdgesIntersected[1], w1.TopViewEdgesIntersected[2], false, Tolerance))
                                 {
                                     seg1st = getWallSegment(w1, 0);
                                     segOtrWall = getWallSegment(w2, 1, true);
@@ -198,9 +198,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                             }
 
                             //other edge cross with the end edge
-                            if (w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, hq))
+                            if (w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, Tolerance))
                             {
-                                if (w2.TopViewEdgesIntersected[2].OnLineSegment(w1.TopViewEdgesIntersected[1], w1.TopViewEdgesIntersected[2], false, hq))
+                                if (w2.TopViewEdgesIntersected[2].OnLineSegment(w1.TopViewEdgesIntersected[1], w1.TopViewEdgesIntersected[2], false, Tolerance))
                                 {
                                     seg2nd = getWallSegment(w1, 1, true);
                                     segCurWall = getWallSegment(w2, 2, true);
@@ -280,12 +280,12 @@ namespace Brivelin.CyAEC.Elements.Wall
                             // case breaks out and the method ends up returning false.
                             if (!flag)
                             {
-                                if (!w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, hq))
+                                if (!w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, Tolerance))
                                 {
                                     break;
                                 }
 
-                                if (!w1.TopViewEdgesIntersected[3].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, hq))
+                                if (!w1.TopViewEdgesIntersected[3].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, Tolerance))
                                 {
                                     break;
                                 }
@@ -339,12 +339,12 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                             if (!flag)
                             {
-                                if (!w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, hq))
+                                if (!w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, Tolerance))
                                 {
                                     break;
                                 }
 
-                                if (!w1.TopViewEdgesIntersected[3].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, hq))
+                                if (!w1.TopViewEdgesIntersected[3].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, Tolerance))
                                 {
                                     break;
                                 }
@@ -394,12 +394,12 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                             if (!flag)
                             {
-                                if (!w1.TopViewEdgesIntersected[1].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, hq))
+                                if (!w1.TopViewEdgesIntersected[1].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, Tolerance))
                                 {
                                     break;
                                 }
 
-                                if (!w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, hq))
+                                if (!w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[3], false, Tolerance))
                                 {
                                     break;
                                 }
@@ -440,12 +440,12 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                             if (!flag)
                             {
-                                if (!w1.TopViewEdgesIntersected[1].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, hq))
+                                if (!w1.TopViewEdgesIntersected[1].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, Tolerance))
                                 {
                                     break;
                                 }
 
-                                if (!w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, hq))
+                                if (!w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[1], w2.TopViewEdgesIntersected[2], false, Tolerance))
                                 {
                                     break;
                                 }
@@ -678,17 +678,17 @@ namespace Brivelin.CyAEC.Elements.Wall
                             // long sides, and w2's cap corners must lie on w1's long sides.
                             // Because of this cross-check, walls that only touch along a line are
                             // rejected.
-                            if (w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], false, hq))
+                            if (w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], false, Tolerance))
                             {
                                 // Corner 3 is tested against w2's side running from corner 0 to
                                 // corner 1, while corner 0 is tested against the side running from
                                 // corner 2 to corner 3. This pairing only fits walls that run in
                                 // opposite directions.
-                                if (w1.TopViewEdgesIntersected[3].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], false, hq))
+                                if (w1.TopViewEdgesIntersected[3].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], false, Tolerance))
                                 {
-                                    if (w2.TopViewEdgesIntersected[0].OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, hq))
+                                    if (w2.TopViewEdgesIntersected[0].OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, Tolerance))
                                     {
-                                        if (w2.TopViewEdgesIntersected[3].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, hq))
+                                        if (w2.TopViewEdgesIntersected[3].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, Tolerance))
                                         {
                                             // Both caps are cleared, because in this overlap the
                                             // cap sides lie within the other wall. Only the long
@@ -718,13 +718,13 @@ namespace Brivelin.CyAEC.Elements.Wall
                             // Here w2 meets at its end, so the corner-to-side pairing swaps:
                             // corner 0 is tested against w2's side from 0 to 1. This fits walls
                             // that run in the same direction.
-                            if (w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], false, hq))
+                            if (w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], false, Tolerance))
                             {
-                                if (w1.TopViewEdgesIntersected[3].OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], false, hq))
+                                if (w1.TopViewEdgesIntersected[3].OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], false, Tolerance))
                                 {
-                                    if (w2.TopViewEdgesIntersected[1].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, hq))
+                                    if (w2.TopViewEdgesIntersected[1].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, Tolerance))
                                     {
-                                        if (w2.TopViewEdgesIntersected[2].OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, hq))
+                                        if (w2.TopViewEdgesIntersected[2].OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, Tolerance))
                                         {
                                             // w2's end cap is side 1, so side 1 is the one cleared
                                             // for w2 here.
@@ -754,13 +754,13 @@ namespace Brivelin.CyAEC.Elements.Wall
                     switch (loc2nd)
                     {
                         case IntersectionLocation.Beginning:
-                            if (w1.TopViewEdgesIntersected[1].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], false, hq))
+                            if (w1.TopViewEdgesIntersected[1].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], false, Tolerance))
                             {
-                                if (w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], false, hq))
+                                if (w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], false, Tolerance))
                                 {
-                                    if (w2.TopViewEdgesIntersected[0].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, hq))
+                                    if (w2.TopViewEdgesIntersected[0].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, Tolerance))
                                     {
-                                        if (w2.TopViewEdgesIntersected[3].OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, hq))
+                                        if (w2.TopViewEdgesIntersected[3].OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, Tolerance))
                                         {
                                             // w1's end cap is side 1. The flags for sides 0 and 2
                                             // flip compared with the Beginning cases.
@@ -786,13 +786,13 @@ namespace Brivelin.CyAEC.Elements.Wall
                             break;
 
                         case IntersectionLocation.End:
-                            if (w1.TopViewEdgesIntersected[1].OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], false, hq))
+                            if (w1.TopViewEdgesIntersected[1].OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], false, Tolerance))
                             {
-                                if (w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], false, hq))
+                                if (w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], false, Tolerance))
                                 {
-                                    if (w2.TopViewEdgesIntersected[1].OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, hq))
+                                    if (w2.TopViewEdgesIntersected[1].OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, Tolerance))
                                     {
-                                        if (w2.TopViewEdgesIntersected[2].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, hq))
+                                        if (w2.TopViewEdgesIntersected[2].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, Tolerance))
                                         {
                                             w1.WallSides[1].Segments.Clear();
                                             w2.WallSides[1].Segments.Clear();
@@ -848,12 +848,12 @@ namespace Brivelin.CyAEC.Elements.Wall
                         case IntersectionLocation.Beginning:
                             // Both tests must pass. w1 corner 0 must lie on w2's side from 0 to 1,
                             // and w2 corner 0 must lie on w1's side from 0 to 1.
-                            if (!w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], false, hq))
+                            if (!w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], false, Tolerance))
                             {
                                 break;
                             }
 
-                            if (!w2.TopViewEdgesIntersected[0].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, hq))
+                            if (!w2.TopViewEdgesIntersected[0].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, Tolerance))
                             {
                                 break;
                             }
@@ -877,12 +877,12 @@ namespace Brivelin.CyAEC.Elements.Wall
                         // w2 meets at its end, so the shared side is w2's side from corner 2 to
                         // corner 3, and w2's cap is side 1.
                         case IntersectionLocation.End:
-                            if (!w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], false, hq))
+                            if (!w1.TopViewEdgesIntersected[0].OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], false, Tolerance))
                             {
                                 break;
                             }
 
-                            if (!w2.TopViewEdgesIntersected[2].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, hq))
+                            if (!w2.TopViewEdgesIntersected[2].OnLineSegment(w1.TopViewEdgesIntersected[0], w1.TopViewEdgesIntersected[1], false, Tolerance))
                             {
                                 break;
                             }
@@ -910,12 +910,12 @@ namespace Brivelin.CyAEC.Elements.Wall
                     switch (loc2nd)
                     {
                         case IntersectionLocation.Beginning:
-                            if (!w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], false, hq))
+                            if (!w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[0], w2.TopViewEdgesIntersected[1], false, Tolerance))
                             {
                                 break;
                             }
 
-                            if (!w2.TopViewEdgesIntersected[0].OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, hq))
+                            if (!w2.TopViewEdgesIntersected[0].OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, Tolerance))
                             {
                                 break;
                             }
@@ -934,12 +934,12 @@ namespace Brivelin.CyAEC.Elements.Wall
                             return true;
 
                         case IntersectionLocation.End:
-                            if (!w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], false, hq))
+                            if (!w1.TopViewEdgesIntersected[2].OnLineSegment(w2.TopViewEdgesIntersected[2], w2.TopViewEdgesIntersected[3], false, Tolerance))
                             {
                                 break;
                             }
 
-                            if (!w2.TopViewEdgesIntersected[2].OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, hq))
+                            if (!w2.TopViewEdgesIntersected[2].OnLineSegment(w1.TopViewEdgesIntersected[2], w1.TopViewEdgesIntersected[3], false, Tolerance))
                             {
                                 break;
                             }
@@ -976,11 +976,11 @@ namespace Brivelin.CyAEC.Elements.Wall
         private static bool IntersectingWallsAreAligned(BaseWall w1, IntersectionLocation l1, BaseWall w2, IntersectionLocation l2)
         {
             // we count case when walls are parsllel but shifted
-            if (!w1.Direction.NearEqual(w2.Direction, hq))
+            if (!w1.Direction.NearEqual(w2.Direction, Tolerance))
             {
                 // Walls facing opposite ways count as aligned too, so the direction is also
                 // compared with its inverse before the pair is rejected.
-                if (!w1.Direction.NearEqual(w2.Direction.Inverted(), hq))
+                if (!w1.Direction.NearEqual(w2.Direction.Inverted(), Tolerance))
                 {
                     return false;
                 }
@@ -1079,7 +1079,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             // Parallel or anti-parallel walls are rejected here. This is the exact complement of
             // the direction test in IntersectingWallsAreAligned, so the two checks never both
             // accept a pair.
-            if (w1.Direction.NearEqual(w2.Direction, hq) || w1.Direction.NearEqual(w2.Direction.Inverted(), hq))
+            if (w1.Direction.NearEqual(w2.Direction, Tolerance) || w1.Direction.NearEqual(w2.Direction.Inverted(), Tolerance))
             {
                 return false;
             }

@@ -540,7 +540,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			// Angles are mapped into (0, 2π]: a negative angle a becomes 2π + a (for example -π/2
 			// becomes 3π/2), and a zero angle becomes 2π. The candidate angles below use the same
 			// mapping, so the subtraction compares like with like.
-			if (baseangle < 0 || Util.NearZero(baseangle, hq))
+			if (baseangle < 0 || Util.NearZero(baseangle, Tolerance))
 			{
 				baseangle = Math.PI + (Math.PI + baseangle);
 			}
@@ -668,7 +668,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			// For collinear segments, seg1's end is snapped onto seg2's start, and the two are
 			// chained directly, with no end cap. vec2 runs from seg1's start to seg2's end, so
 			// this asks whether seg2 ends on seg1's line, not merely whether it is parallel.
-			if (vec1.NearEqual(vec2, hq) || vec1.NearEqual(vec2.Inverted(), hq))
+			if (vec1.NearEqual(vec2, Tolerance) || vec1.NearEqual(vec2.Inverted(), Tolerance))
 			{
 				_seg1.p2.CopyValuesFrom(_seg2.p1);
 				WallIntersector.ConnectSegments(_seg1, _seg2);

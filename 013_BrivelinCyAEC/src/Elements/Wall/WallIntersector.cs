@@ -15,7 +15,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 		/// <summary>
 		/// Distance tolerance for treating corners as coinciding or lying on an edge.
 		/// </summary>
-		static double hq = 0.001;
+		static double Tolerance = 0.001;
 		/// <summary>
 		/// Returns the walls that overlap, line up with, or were joined to the given wall, and
 		/// reshapes that wall's outline and centre line along the way. When stopAtSelf is true, the
@@ -136,11 +136,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 				for (int corner = 0;corner<4;corner++)
 				{
 					// Corners 0 and 3 sit at the centre line's start and corners 1 and 2 at its
-					// end. When a corner lies within hq of a neighbour's corner, it snaps onto
+					// end. When a corner lies within Tolerance of a neighbour's corner, it snaps onto
 					// that corner, and the opposite corner is rebuilt one thickness away across
 					// the wall. For example, with thickness 0.2, the centre end lands 0.1 from
 					// each rebuilt corner, and its z is kept.
-					if (wall.TopViewEdges[0].NearEqual(other.TopViewEdgesIntersected[corner] , hq))
+					if (wall.TopViewEdges[0].NearEqual(other.TopViewEdgesIntersected[corner] , Tolerance))
 					{
 						double distance = wall.TopViewEdges[0].GetDistanceTo(other.TopViewEdgesIntersected[corner]);
 						wall.TopViewEdges[0].CopyValuesFrom(other.TopViewEdgesIntersected[corner]);
@@ -150,7 +150,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						int addedIndex = touchingWalls.Add(other);
 						break;
 					}
-					else if (wall.TopViewEdges[3].NearEqual(other.TopViewEdgesIntersected[corner] , hq))
+					else if (wall.TopViewEdges[3].NearEqual(other.TopViewEdgesIntersected[corner] , Tolerance))
 					{
 						double distance = wall.TopViewEdges[3].GetDistanceTo(other.TopViewEdgesIntersected[corner]);
 						wall.TopViewEdges[3].CopyValuesFrom(other.TopViewEdgesIntersected[corner]);
@@ -160,7 +160,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						int addedIndex = touchingWalls.Add(other);
 						break;
 					}
-					else if (wall.TopViewEdges[1].NearEqual(other.TopViewEdgesIntersected[corner] , hq))
+					else if (wall.TopViewEdges[1].NearEqual(other.TopViewEdgesIntersected[corner] , Tolerance))
 					{
 						double distance = wall.TopViewEdges[1].GetDistanceTo(other.TopViewEdgesIntersected[corner]);
 						wall.TopViewEdges[1].CopyValuesFrom(other.TopViewEdgesIntersected[corner]);
@@ -170,7 +170,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						touchingWalls.Add(other);
 						break;
 					}
-					else if (wall.TopViewEdges[2].NearEqual(other.TopViewEdgesIntersected[corner] , hq))
+					else if (wall.TopViewEdges[2].NearEqual(other.TopViewEdgesIntersected[corner] , Tolerance))
 					{
 						double distance = wall.TopViewEdges[2].GetDistanceTo(other.TopViewEdgesIntersected[corner]);
 						wall.TopViewEdges[2].CopyValuesFrom(other.TopViewEdgesIntersected[corner]);
@@ -197,7 +197,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						// Here only the centre start is moved, to the foot of the perpendicular on
 						// the neighbour's edge, and Reset rebuilds the outline from it. As in the
 						// other corner cases below, only a Normal intersection is accepted.
-						if (wall.TopViewEdges[0].OnLineSegment(edge.p1,edge.p2 , hq))
+						if (wall.TopViewEdges[0].OnLineSegment(edge.p1,edge.p2 , Tolerance))
 						{
 							Intersection2.LineIntersectionResult result = Intersection2.IntersectionTwoLines(wall.TopViewEdges[0] , wall.TopViewEdges[1] , edge.p1 , edge.p2);
 							if (result.Hit && result.Type == Intersection2.LineIntersectionType.Normal)
@@ -217,7 +217,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						// Corners lying on a neighbour's edge are moved to where the wall's own
 						// side line crosses that edge. This extends or trims the wall onto the
 						// neighbour.
-						if (wall.TopViewEdges[3].OnLineSegment(edge.p1,edge.p2,hq))
+						if (wall.TopViewEdges[3].OnLineSegment(edge.p1,edge.p2,Tolerance))
 						{
 							Intersection2.LineIntersectionResult result = Intersection2.IntersectionTwoLines(wall.TopViewEdges[2],wall.TopViewEdges[3],edge.p1,edge.p2);
 							if (result.Hit && result.Type == Intersection2.LineIntersectionType.Normal)
@@ -231,7 +231,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 								break;
 							}
 						}
-						if (wall.TopViewEdges[1].OnLineSegment(edge.p1,edge.p2,hq))
+						if (wall.TopViewEdges[1].OnLineSegment(edge.p1,edge.p2,Tolerance))
 						{
 							Intersection2.LineIntersectionResult result = Intersection2.IntersectionTwoLines(wall.TopViewEdges[0],wall.TopViewEdges[1],edge.p1,edge.p2);
 							if (result.Hit && result.Type == Intersection2.LineIntersectionType.Normal)
@@ -245,7 +245,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 								break;
 							}
 						}
-						if (wall.TopViewEdges[2].OnLineSegment(edge.p1,edge.p2,hq))
+						if (wall.TopViewEdges[2].OnLineSegment(edge.p1,edge.p2,Tolerance))
 						{
 							Intersection2.LineIntersectionResult result = Intersection2.IntersectionTwoLines(wall.TopViewEdges[3],wall.TopViewEdges[2],edge.p1,edge.p2);
 							if (result.Hit && result.Type == Intersection2.LineIntersectionType.Normal)
