@@ -30,7 +30,7 @@ namespace A
         }
 
         // Builds the NcTree of the roof.
-        public NcTree L()
+        public NcTree BuildTree()
         {
             try
             {
@@ -46,17 +46,17 @@ namespace A
             catch (Exception ex)
             {
                 Logging.Log(this, ex.StackTrace);
-                // null means the tree could not be built. The overload below returns false for it.
+                // null means the tree could not be built. BuildSolids returns false for it.
                 return null;
             }
         }
 
         // Builds the NcTree and adds its solids, lifted to the level of the roof, to the collection.
-        public bool L(SolidCollList collList)
+        public bool BuildSolids(SolidCollList collList)
         {
             try
             {
-                NcTree ncTree = L();
+                NcTree ncTree = BuildTree();
                 if (ncTree == null)
                 {
                     return false;

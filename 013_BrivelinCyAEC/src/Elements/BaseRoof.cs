@@ -801,7 +801,7 @@ namespace Brivelin.CyAEC.Elements
             if (ComputeRoof())
             {
                 A.RoofTimberBuilder rcb = new A.RoofTimberBuilder(this);
-                var tree = rcb.L();
+                var tree = rcb.BuildTree();
                 // A tree is returned only when it produces solids; otherwise the result is null.
                 if ( tree != null )
                     if (tree.CreateSolids(null) != null)

@@ -440,7 +440,7 @@ namespace Brivelin.CyAEC.Elements.Roof
             if (this.ComputeRoof())
             {
                 var Ncroof = new A.RoofTimberBuilder(this);
-                NcTree nctree = Ncroof.L();
+                NcTree nctree = Ncroof.BuildTree();
 
                 if (nctree != null)
                 {
@@ -482,7 +482,7 @@ namespace Brivelin.CyAEC.Elements.Roof
                 if (this.ComputeRoof())
                 {                    
                     var Ncroof = new A.RoofTimberBuilder(this);
-                    NcTree nctree = Ncroof.L();
+                    NcTree nctree = Ncroof.BuildTree();
 
                     if (nctree != null)
                     {
@@ -2317,7 +2317,7 @@ namespace Brivelin.CyAEC.Elements.Roof
                     {
                         A.RoofTimberBuilder roofStructCreator = new A.RoofTimberBuilder(this);
 
-                        bool ok = roofStructCreator.L(solids);
+                        bool ok = roofStructCreator.BuildSolids(solids);
                     }
                 }
 
