@@ -24,7 +24,7 @@ namespace A
 		/// <summary>
 		/// Builds the panel in material materialId; connectors gets each block's top outline.
 		/// </summary>
-		internal Brivelin.CySolid.Solid L(int materialId, out Brivelin.CyAEC.Elements.ConnectorList connectors)
+		internal Brivelin.CySolid.Solid Build(int materialId, out Brivelin.CyAEC.Elements.ConnectorList connectors)
 		{
 			connectors = new Brivelin.CyAEC.Elements.ConnectorList();
 			Brivelin.CySolid.Solid panel = null;

@@ -143,7 +143,7 @@ namespace A
 					FlightPanel ir = new FlightPanel(this);
 					Brivelin.CyAEC.Elements.ConnectorList connectorList = null;
 					Brivelin.CySolid.Solid solid = new Brivelin.CySolid.Solid();
-					solid = ir.L(this.mProps.mMatFlightpanelID, out connectorList);
+					solid = ir.Build(this.mProps.mMatFlightpanelID, out connectorList);
 					// The flight panel is lowered by StepThickness, to the same depth as the step
 					// coverings' bases.
 					Brivelin.CyMath.Vector3 vector = new Brivelin.CyMath.Vector3(0.0, 0.0, -this.mProps.StepThickness);
