@@ -23,7 +23,7 @@ namespace A
         /// <summary>
         /// Appends a line; returns its index.
         /// </summary>
-        public int L(WalkingLineSegment line)
+        public int Add(WalkingLineSegment line)
         {
             return items.Add(line);
         }

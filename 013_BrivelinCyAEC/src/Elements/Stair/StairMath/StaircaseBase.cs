@@ -1325,7 +1325,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			for (int i = 1; i < vector2List.Count; i++)
 			{
 				A.WalkingLineSegment segment = new A.WalkingLineSegment(vector2List[i - 1], vector2List[i]);
-				segments.L(segment);
+				segments.Add(segment);
 			}
 			if (curve.L(segments.Count))
 			{
@@ -1373,7 +1373,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				for (int i = 1; i < vector2List.Count; i++)
 				{
 					A.WalkingLineSegment segment = new A.WalkingLineSegment(vector2List[i - 1], vector2List[i]);
-					segments.L(segment);
+					segments.Add(segment);
 				}
 				if (StairCurve.L(segments))
 				{
@@ -1453,7 +1453,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				for (int i = 1; i < vector2List.Count; i++)
 				{
 					A.WalkingLineSegment segment = new A.WalkingLineSegment(vector2List[i - 1], vector2List[i]);
-					segments.L(segment);
+					segments.Add(segment);
 				}
 				if (segments.Count <= 0)
 				{
@@ -1493,7 +1493,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					A.ArcStairCurve next = curveBaseEleCollection[k] as A.ArcStairCurve;
 					if (curve.P(previous, next, out joint))
 					{
-						joints.L(joint);
+						joints.Add(joint);
 					}
 				}
 				if (curve.L(2 * segments.Count + 1))
