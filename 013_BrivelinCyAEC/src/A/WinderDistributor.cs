@@ -92,7 +92,7 @@ namespace A
                 int k = 0;
                 int hitIndex = -1;
                 int cntSteps = stairCurveCenter.CntSteps;
-                double going = stairCurveCenter.acb(0);
+                double going = stairCurveCenter.dGetEwigkeit(0);
                 double minRatio = 0.075;
                 double ratioBefore = 0.5;
                 double ratioAfter;
@@ -133,7 +133,7 @@ namespace A
                     double best = 1E+30;
                     while (k < stairCurveCenter.Elements.Count)
                     {
-                        double distance = Brivelin.CyMath.Util.Abs(position - stairCurveCenter.acc(k));
+                        double distance = Brivelin.CyMath.Util.Abs(position - stairCurveCenter.dGetBahnLaenge(k));
                         // The 1E-08 slack lets a later element at an equal distance win the tie.
                         if (distance < best + 1E-08)
                         {
@@ -151,7 +151,7 @@ namespace A
                         return false;
                     }
                     double middle = stairStepsCenter[targetStep].mDistance + stairStepsCenter[targetStep].mGoing / 2.0;
-                    double shift = stairCurveCenter.acc(closest) - middle;
+                    double shift = stairCurveCenter.dGetBahnLaenge(closest) - middle;
                     // Worked example: going 0.25 with the element 0.05 past the tread middle gives
                     // ratioBefore = (0.125 + 0.05) / 0.25 = 0.7 and ratioAfter = 0.3.
                     ratioBefore = (going / 2.0 + shift) / going;
@@ -516,7 +516,7 @@ namespace A
         {
             try
             {
-                double going = this.CenterCurve.acb(0);
+                double going = this.CenterCurve.dGetEwigkeit(0);
                 if (going < 1E-08)
                 {
                     return false;
@@ -548,7 +548,7 @@ namespace A
         {
             try
             {
-                double going = this.CenterCurve.acb(0);
+                double going = this.CenterCurve.dGetEwigkeit(0);
                 if (going < 1E-08)
                 {
                     return false;
@@ -756,7 +756,7 @@ namespace A
                             }
                             else
                             {
-                                snapDistance += curve.aby(index);
+                                snapDistance += curve.dGetElemDistance(index);
                                 if (curve.L(snapDistance, ref snapPoint) >= 0)
                                 {
                                     if (snapPoint.GetDistanceTo(point) < tolerance)
@@ -811,8 +811,8 @@ namespace A
                 Brivelin.CyAEC.Elements.Stair.StairMath.StepPoint innerStep = null;
                 for (i = 0; i < this.CenterCurve.CntSteps; i++)
                 {
-                    centerStep = this.CenterCurve.abz(i);
-                    innerStep = this.LeftCurve.abz(i);
+                    centerStep = this.CenterCurve.GetStep(i);
+                    innerStep = this.LeftCurve.GetStep(i);
                     if (this.CenterCurve.L(centerStep.mDistance, ref centerPoint) < 0)
                     {
                         return false;
@@ -840,7 +840,7 @@ namespace A
                         {
                             continue;
                         }
-                        Brivelin.CyAEC.Elements.Stair.StairMath.StepPoint previousLeft = left.abz(i - 1);
+                        Brivelin.CyAEC.Elements.Stair.StairMath.StepPoint previousLeft = left.GetStep(i - 1);
                         leftPoint.x = previousLeft.X;
                         leftPoint.y = previousLeft.Y;
                         leftDistance = previousLeft.mDistance;
@@ -860,20 +860,20 @@ namespace A
                         {
                             continue;
                         }
-                        Brivelin.CyAEC.Elements.Stair.StairMath.StepPoint previousRight = right.abz(i - 1);
+                        Brivelin.CyAEC.Elements.Stair.StairMath.StepPoint previousRight = right.GetStep(i - 1);
                         rightPoint.x = previousRight.X;
                         rightPoint.y = previousRight.Y;
                         rightDistance = previousRight.mDistance;
                     }
-                    leftStep = left.abz(i);
-                    Brivelin.CyAEC.Elements.Stair.StairMath.StepPoint rightStep = right.abz(i);
+                    leftStep = left.GetStep(i);
+                    Brivelin.CyAEC.Elements.Stair.StairMath.StepPoint rightStep = right.GetStep(i);
                     // Positions must not go backwards along a curve. A step that lands before its
                     // predecessor is pushed 0.005 past it, and only one side is corrected per
                     // step.
                     if (i > 1)
                     {
-                        Brivelin.CyAEC.Elements.Stair.StairMath.StepPoint previousLeftStep = left.abz(i - 1);
-                        Brivelin.CyAEC.Elements.Stair.StairMath.StepPoint previousRightStep = right.abz(i - 1);
+                        Brivelin.CyAEC.Elements.Stair.StairMath.StepPoint previousLeftStep = left.GetStep(i - 1);
+                        Brivelin.CyAEC.Elements.Stair.StairMath.StepPoint previousRightStep = right.GetStep(i - 1);
                         if (previousLeftStep.mDistance > leftDistance)
                         {
                             double shiftedLeft = previousLeftStep.mDistance + 0.005;
@@ -935,9 +935,9 @@ namespace A
                 Brivelin.CyAEC.Elements.Stair.StairMath.StepPoint rightStep = null;
                 for (i = 0; i < this.CenterCurve.CntSteps; i++)
                 {
-                    centerStep = this.CenterCurve.abz(i);
-                    innerStep = this.LeftCurve.abz(i);
-                    rightStep = this.RightCurve.abz(i);
+                    centerStep = this.CenterCurve.GetStep(i);
+                    innerStep = this.LeftCurve.GetStep(i);
+                    rightStep = this.RightCurve.GetStep(i);
                     if (this.CenterCurve.L(centerStep.mDistance, ref centerPoint) < 0)
                     {
                         return false;
@@ -960,8 +960,8 @@ namespace A
                 {
                     for (i = 0; i < lastIndex; i++)
                     {
-                        currentStep = this.RightCurve.abz(i);
-                        nextStep = this.RightCurve.abz(i + 1);
+                        currentStep = this.RightCurve.GetStep(i);
+                        nextStep = this.RightCurve.GetStep(i + 1);
                         currentStep.mGoing = nextStep.mDistance - currentStep.mDistance;
                     }
                     // The last step's going runs to the curve length.
@@ -1002,8 +1002,8 @@ namespace A
                 Brivelin.CyAEC.Elements.Stair.StairMath.StepPoint rightStep = null;
                 for (int i = 0; i < this.CenterCurve.CntSteps; i++)
                 {
-                    leftStep = this.LeftCurve.abz(i);
-                    rightStep = this.RightCurve.abz(i);
+                    leftStep = this.LeftCurve.GetStep(i);
+                    rightStep = this.RightCurve.GetStep(i);
                     if (leftStep.mNumOfDisEle == zoneIndex)
                     {
                         minGoing = Brivelin.CyMath.Util.Min(minGoing, leftStep.mGoing);

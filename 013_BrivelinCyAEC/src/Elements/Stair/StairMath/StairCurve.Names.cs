@@ -9,10 +9,6 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
     /// </summary>
     public partial class StairCurve {
         internal bool H(int iRows, double dLange, double dBreite) { return dAskAnzahlung(iRows, dLange, dBreite); }
-        internal StepPoint abz(int iRows) { return GetStep(iRows); }
-        internal double aby(int I) { return dGetElemDistance(I); }
-        internal double acb(int iRows) { return dGetEwigkeit(iRows); }
-        internal double acc(int iRows) { return dGetBahnLaenge(iRows); }
         internal bool P(int I) { return IsArc(I); }
         internal bool T(int I) { return IsLine(I); }
         internal bool M(int A, int B) { return dElemState(A, B); }
@@ -30,7 +26,6 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal bool L(int I, WalkingLineSegment SC1) { return dAskW(I, SC1); }
         internal bool L(int iRows, double dRadius, WalkingLineSegment dw1, WalkingLineSegment dw2) { return dAskBogenRadius(iRows, dRadius, dw1, dw2); }
         internal bool L(double dR, WalkingLineSegment dw1, WalkingLineSegment dw2) { return dAskWirkung(dR, dw1, dw2); }
-        internal bool aca(WalkingLineSegment dw1, WalkingLineSegment dw2) { return dAskWirkung(dw1, dw2); }
         internal bool M(int iRows, WalkingLineSegment dw1, WalkingLineSegment dw2) { return dAskLWrechts(iRows, dw1, dw2); }
         internal bool L(double dR, WalkingLineSegment a, out CurveBaseEle B) { return dAskE(dR, a, out B); }
         internal bool M(double dR, WalkingLineSegment a, out CurveBaseEle B) { return dAskP(dR, a, out B); }

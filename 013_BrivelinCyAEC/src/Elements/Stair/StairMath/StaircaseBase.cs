@@ -384,17 +384,17 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						{
 							// With Going 0.26 this is min(0.325, 0.5) = 0.325 m.
 							double maxLength = Util.Min(1.25 * mProps.Going, mMaxShortGoing);
-							double middleLength = walkingLine.aby(i + 1);
+							double middleLength = walkingLine.dGetElemDistance(i + 1);
 							if (walkingLine.M(i, i + 2))
 							{
 								walkingLine.L(i, ref endPos);
-								endPos += walkingLine.aby(i);
+								endPos += walkingLine.dGetElemDistance(i);
 								step = 1;
 							}
 							else if (middleLength < maxLength)
 							{
 								walkingLine.L(i + 2, ref endPos);
-								endPos += walkingLine.aby(i + 2);
+								endPos += walkingLine.dGetElemDistance(i + 2);
 								step = 2;
 								// Joining continues as long as the element two ahead still
 								// qualifies and does not match the current one.
@@ -403,7 +403,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							else
 							{
 								walkingLine.L(i, ref endPos);
-								endPos += walkingLine.aby(i);
+								endPos += walkingLine.dGetElemDistance(i);
 								step = 1;
 							}
 							i += step;
@@ -413,13 +413,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							if (walkingLine.M(i, i + 1))
 							{
 								walkingLine.L(i, ref endPos);
-								endPos += walkingLine.aby(i);
+								endPos += walkingLine.dGetElemDistance(i);
 								step = 0;
 							}
 							else
 							{
 								walkingLine.L(i + 1, ref endPos);
-								endPos += walkingLine.aby(i + 1);
+								endPos += walkingLine.dGetElemDistance(i + 1);
 								step = 1;
 								repeat = walkingLine.P(i + step) && !walkingLine.M(i, i + step);
 							}
@@ -428,7 +428,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						else
 						{
 							walkingLine.L(i, ref endPos);
-							endPos += walkingLine.aby(i);
+							endPos += walkingLine.dGetElemDistance(i);
 						}
 						// cntGroups advances only when the group was accepted, so rejected groups
 						// leave no gap in the numbering.
@@ -1528,7 +1528,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							{
 								second = new A.WalkingLineSegment(joints[l + 1]);
 							}
-							if (curve.aca(first, second) && curve.M(index, first, second))
+							if (curve.dAskWirkung(first, second) && curve.M(index, first, second))
 							{
 								index++;
 							}
