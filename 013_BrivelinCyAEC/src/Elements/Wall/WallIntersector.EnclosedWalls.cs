@@ -118,13 +118,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				if (flag3)
 				{
-					// abm appears to return the first and last segment of a side. If both ends of
+					// GetTopBottomSegment appears to return the first and last segment of a side. If both ends of
 					// that face lie inside current4, current4 covers the face, so it is dropped
 					// along with the listed walls it intersects.
 					if (baseC.WallSides[0].Segments.Count > 0)
 					{
-						Line2 line = WallIntersector.abm(baseC, 0, true);
-						Line2 line2 = WallIntersector.abm(baseC, 0, false);
+						Line2 line = WallIntersector.GetTopBottomSegment(baseC, 0, true);
+						Line2 line2 = WallIntersector.GetTopBottomSegment(baseC, 0, false);
 						if (line != null && line2 != null && current4.TopViewEdgesIntersected.IsPointInside(line.p1, true, true) && current4.TopViewEdgesIntersected.IsPointInside(line2.p2, true, true))
 						{
 							baseObjectCollList.Add(current4);
@@ -141,8 +141,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 					}
 					if (baseC.WallSides[2].Segments.Count > 0)
 					{
-						Line2 line = WallIntersector.abm(baseC, 2, true);
-						Line2 line2 = WallIntersector.abm(baseC, 2, false);
+						Line2 line = WallIntersector.GetTopBottomSegment(baseC, 2, true);
+						Line2 line2 = WallIntersector.GetTopBottomSegment(baseC, 2, false);
 						if (line != null && line2 != null && current4.TopViewEdgesIntersected.IsPointInside(line.p1, true, true) && current4.TopViewEdgesIntersected.IsPointInside(line2.p2, true, true))
 						{
 							baseObjectCollList.Add(current4);
@@ -197,8 +197,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 				{
 					if (current4.WallSides[0].Segments.Count > 0)
 					{
-						Line2 line = WallIntersector.abm(current4, 0, true);
-						Line2 line2 = WallIntersector.abm(current4, 0, false);
+						Line2 line = WallIntersector.GetTopBottomSegment(current4, 0, true);
+						Line2 line2 = WallIntersector.GetTopBottomSegment(current4, 0, false);
 						if (line != null && line2 != null && baseC.TopViewEdgesIntersected.IsPointInside(line.p1, true, true) && baseC.TopViewEdgesIntersected.IsPointInside(line2.p2, true, true))
 						{
 							baseObjectCollList.Add(current4);
@@ -215,8 +215,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 					}
 					if (current4.WallSides[2].Segments.Count > 0)
 					{
-						Line2 line = WallIntersector.abm(current4, 2, true);
-						Line2 line2 = WallIntersector.abm(current4, 2, false);
+						Line2 line = WallIntersector.GetTopBottomSegment(current4, 2, true);
+						Line2 line2 = WallIntersector.GetTopBottomSegment(current4, 2, false);
 						if (line != null && line2 != null && baseC.TopViewEdgesIntersected.IsPointInside(line.p1, true, true) && baseC.TopViewEdgesIntersected.IsPointInside(line2.p2, true, true))
 						{
 							baseObjectCollList.Add(current4);

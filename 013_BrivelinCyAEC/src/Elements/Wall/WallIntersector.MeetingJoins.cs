@@ -92,7 +92,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             switch (wallLocation)
             {
                 case IntersectionLocation.Beginning:
-                    wallLine = abm(wall, 2, false);
+                    wallLine = GetTopBottomSegment(wall, 2, false);
                     if (wallLine != null)
                     {
                         // Only the first segment that starts at wallLine.p2 is looked at. The loop
@@ -121,7 +121,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     break;
 
                 case IntersectionLocation.End:
-                    wallLine = abm(wall, 0, false);
+                    wallLine = GetTopBottomSegment(wall, 0, false);
                     if (wallLine != null)
                     {
                         // Same rule as at the beginning, but using side 0 and side 1.
@@ -147,7 +147,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     switch (otherLocation)
                     {
                         case IntersectionLocation.Beginning:
-                            boundary = abm(other, 0, true);
+                            boundary = GetTopBottomSegment(other, 0, true);
                             // Side 0 is tried first. Side 2 is used when side 0 finds nothing or
                             // the boundary end lies to its left.
                             wallLine = L(wall, 0, boundary);
@@ -201,7 +201,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         case IntersectionLocation.End:
                             // Mirror of the Beginning case: the boundary comes from the other
                             // wall's side 2, and distances are measured to boundary.p2.
-                            boundary = abm(other, 2, true);
+                            boundary = GetTopBottomSegment(other, 2, true);
                             wallLine = L(wall, 0, boundary);
                             if (wallLine == null || wallLine.OnLeftSide(boundary.p1))
                             {
@@ -258,7 +258,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 case IntersectionLocation.Beginning:
                     // For the other wall, the segment on side 3 that ends at the corner start is
                     // found. The same parallel rule as above decides whether it is removed.
-                    otherLine = abm(other, 0, true);
+                    otherLine = GetTopBottomSegment(other, 0, true);
                     if (otherLine != null)
                     {
                         foreach (WallSegment segment in other.WallSides[3].Segments)
@@ -280,7 +280,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     break;
 
                 case IntersectionLocation.End:
-                    otherLine = abm(other, 2, true);
+                    otherLine = GetTopBottomSegment(other, 2, true);
                     if (otherLine != null)
                     {
                         foreach (WallSegment segment in other.WallSides[1].Segments)
@@ -305,7 +305,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     switch (wallLocation)
                     {
                         case IntersectionLocation.Beginning:
-                            boundary = abm(wall, 2, false);
+                            boundary = GetTopBottomSegment(wall, 2, false);
                             // Side 2 is tried when side 0 finds nothing or the boundary end lies
                             // to its left.
                             otherLine = L(other, 0, boundary);
@@ -353,7 +353,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                             break;
 
                         case IntersectionLocation.End:
-                            boundary = abm(wall, 0, false);
+                            boundary = GetTopBottomSegment(wall, 0, false);
                             otherLine = L(other, 0, boundary);
                             if (otherLine == null || otherLine.OnLeftSide(boundary.p1))
                             {

@@ -45,16 +45,16 @@ namespace Brivelin.CyAEC.Elements.Wall
 							// branch tries corner 2 against the 2–3 edge for the other side.
 							if (firstWall.TopViewEdgesIntersected[1].OnLineSegment(secondWall.TopViewEdgesIntersected[0], secondWall.TopViewEdgesIntersected[1], false))
 							{
-								firstEndSegment = WallIntersector.abm(firstWall, 1, true);
-								secondEndSegment = WallIntersector.abm(secondWall, 1, true);
+								firstEndSegment = WallIntersector.GetTopBottomSegment(firstWall, 1, true);
+								secondEndSegment = WallIntersector.GetTopBottomSegment(secondWall, 1, true);
 								if (firstEndSegment != null && secondEndSegment != null)
 								{
 									if (firstEndSegment.p1.OnLineSegment(secondWall.TopViewEdgesIntersected[0], secondWall.TopViewEdgesIntersected[1], false))
 									{
 										if (secondEndSegment.p1.OnLineSegment(firstWall.TopViewEdgesIntersected[0], firstWall.TopViewEdgesIntersected[1], false))
 										{
-											WallSegment firstSideSegment = WallIntersector.abm(firstWall, 0, false);
-											WallSegment secondSideSegment = WallIntersector.abm(secondWall, 0, false);
+											WallSegment firstSideSegment = WallIntersector.GetTopBottomSegment(firstWall, 0, false);
+											WallSegment secondSideSegment = WallIntersector.GetTopBottomSegment(secondWall, 0, false);
 											if (firstSideSegment != null && secondSideSegment != null)
 											{
 												// Both containment checks run before either
@@ -88,16 +88,16 @@ namespace Brivelin.CyAEC.Elements.Wall
 							}
 							else if (firstWall.TopViewEdgesIntersected[2].OnLineSegment(secondWall.TopViewEdgesIntersected[2], secondWall.TopViewEdgesIntersected[3], false))
 							{
-								firstEndSegment = WallIntersector.abm(firstWall, 1, true);
-								secondEndSegment = WallIntersector.abm(secondWall, 1, true);
+								firstEndSegment = WallIntersector.GetTopBottomSegment(firstWall, 1, true);
+								secondEndSegment = WallIntersector.GetTopBottomSegment(secondWall, 1, true);
 								if (firstEndSegment != null && secondEndSegment != null)
 								{
 									if (firstEndSegment.p2.OnLineSegment(secondWall.TopViewEdgesIntersected[2], secondWall.TopViewEdgesIntersected[3], false))
 									{
 										if (secondEndSegment.p2.OnLineSegment(firstWall.TopViewEdgesIntersected[2], firstWall.TopViewEdgesIntersected[3], false))
 										{
-											WallSegment firstSideSegment = WallIntersector.abm(firstWall, 2, true);
-											WallSegment secondSideSegment = WallIntersector.abm(secondWall, 2, true);
+											WallSegment firstSideSegment = WallIntersector.GetTopBottomSegment(firstWall, 2, true);
+											WallSegment secondSideSegment = WallIntersector.GetTopBottomSegment(secondWall, 2, true);
 											if (firstSideSegment != null && secondSideSegment != null)
 											{
 												if (!firstWall.TopViewEdgesIntersected[2].OnLineSegment(secondSideSegment.p1, secondSideSegment.p2, false))
@@ -130,16 +130,16 @@ namespace Brivelin.CyAEC.Elements.Wall
 						// edges.
 						if (firstWall.TopViewEdgesIntersected[1].OnLineSegment(secondWall.TopViewEdgesIntersected[2], secondWall.TopViewEdgesIntersected[3], false))
 						{
-							firstEndSegment = WallIntersector.abm(firstWall, 1, true);
-							secondStartSegment = WallIntersector.abm(secondWall, 3, true);
+							firstEndSegment = WallIntersector.GetTopBottomSegment(firstWall, 1, true);
+							secondStartSegment = WallIntersector.GetTopBottomSegment(secondWall, 3, true);
 							if (firstEndSegment != null && secondStartSegment != null)
 							{
 								if (firstEndSegment.p1.OnLineSegment(secondWall.TopViewEdgesIntersected[2], secondWall.TopViewEdgesIntersected[3], false))
 								{
 									if (secondStartSegment.p1.OnLineSegment(firstWall.TopViewEdgesIntersected[0], firstWall.TopViewEdgesIntersected[1], false))
 									{
-										WallSegment firstSideSegment = WallIntersector.abm(firstWall, 0, false);
-										WallSegment secondSideSegment = WallIntersector.abm(secondWall, 2, false);
+										WallSegment firstSideSegment = WallIntersector.GetTopBottomSegment(firstWall, 0, false);
+										WallSegment secondSideSegment = WallIntersector.GetTopBottomSegment(secondWall, 2, false);
 										if (firstSideSegment != null && secondSideSegment != null)
 										{
 											if (!firstWall.TopViewEdgesIntersected[1].OnLineSegment(secondSideSegment.p1, secondSideSegment.p2, false))
@@ -164,16 +164,16 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							if (firstWall.TopViewEdgesIntersected[2].OnLineSegment(secondWall.TopViewEdgesIntersected[0], secondWall.TopViewEdgesIntersected[1], false))
 							{
-								firstEndSegment = WallIntersector.abm(firstWall, 1, true);
-								secondStartSegment = WallIntersector.abm(secondWall, 3, true);
+								firstEndSegment = WallIntersector.GetTopBottomSegment(firstWall, 1, true);
+								secondStartSegment = WallIntersector.GetTopBottomSegment(secondWall, 3, true);
 								if (firstEndSegment != null && secondStartSegment != null)
 								{
 									if (firstEndSegment.p2.OnLineSegment(secondWall.TopViewEdgesIntersected[0], secondWall.TopViewEdgesIntersected[1], false))
 									{
 										if (secondStartSegment.p2.OnLineSegment(firstWall.TopViewEdgesIntersected[2], firstWall.TopViewEdgesIntersected[3], false))
 										{
-											WallSegment firstSideSegment = WallIntersector.abm(firstWall, 2, true);
-											WallSegment secondSideSegment = WallIntersector.abm(secondWall, 0, true);
+											WallSegment firstSideSegment = WallIntersector.GetTopBottomSegment(firstWall, 2, true);
+											WallSegment secondSideSegment = WallIntersector.GetTopBottomSegment(secondWall, 0, true);
 											if (firstSideSegment != null && secondSideSegment != null)
 											{
 												if (!firstWall.TopViewEdgesIntersected[2].OnLineSegment(secondSideSegment.p1, secondSideSegment.p2, false))
@@ -208,16 +208,16 @@ namespace Brivelin.CyAEC.Elements.Wall
 					{
 						if (firstWall.TopViewEdgesIntersected[0].OnLineSegment(secondWall.TopViewEdgesIntersected[2], secondWall.TopViewEdgesIntersected[3], false))
 						{
-							firstStartSegment = WallIntersector.abm(firstWall, 3, true);
-							secondEndSegment = WallIntersector.abm(secondWall, 1, true);
+							firstStartSegment = WallIntersector.GetTopBottomSegment(firstWall, 3, true);
+							secondEndSegment = WallIntersector.GetTopBottomSegment(secondWall, 1, true);
 							if (firstStartSegment != null && secondEndSegment != null)
 							{
 								if (firstStartSegment.p2.OnLineSegment(secondWall.TopViewEdgesIntersected[2], secondWall.TopViewEdgesIntersected[3], false))
 								{
 									if (secondEndSegment.p2.OnLineSegment(firstWall.TopViewEdgesIntersected[0], firstWall.TopViewEdgesIntersected[1], false))
 									{
-										WallSegment firstSideSegment = WallIntersector.abm(firstWall, 0, true);
-										WallSegment secondSideSegment = WallIntersector.abm(secondWall, 2, true);
+										WallSegment firstSideSegment = WallIntersector.GetTopBottomSegment(firstWall, 0, true);
+										WallSegment secondSideSegment = WallIntersector.GetTopBottomSegment(secondWall, 2, true);
 										if (firstSideSegment != null && secondSideSegment != null)
 										{
 											if (!firstWall.TopViewEdgesIntersected[0].OnLineSegment(secondSideSegment.p1, secondSideSegment.p2, false))
@@ -242,16 +242,16 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							if (firstWall.TopViewEdgesIntersected[3].OnLineSegment(secondWall.TopViewEdgesIntersected[0], secondWall.TopViewEdgesIntersected[1], false))
 							{
-								firstStartSegment = WallIntersector.abm(firstWall, 3, true);
-								secondEndSegment = WallIntersector.abm(secondWall, 1, true);
+								firstStartSegment = WallIntersector.GetTopBottomSegment(firstWall, 3, true);
+								secondEndSegment = WallIntersector.GetTopBottomSegment(secondWall, 1, true);
 								if (firstStartSegment != null && secondEndSegment != null)
 								{
 									if (firstStartSegment.p1.OnLineSegment(secondWall.TopViewEdgesIntersected[0], secondWall.TopViewEdgesIntersected[1], false))
 									{
 										if (secondEndSegment.p1.OnLineSegment(firstWall.TopViewEdgesIntersected[2], firstWall.TopViewEdgesIntersected[3], false))
 										{
-											WallSegment firstSideSegment = WallIntersector.abm(firstWall, 2, false);
-											WallSegment secondSideSegment = WallIntersector.abm(secondWall, 0, false);
+											WallSegment firstSideSegment = WallIntersector.GetTopBottomSegment(firstWall, 2, false);
+											WallSegment secondSideSegment = WallIntersector.GetTopBottomSegment(secondWall, 0, false);
 											if (firstSideSegment != null && secondSideSegment != null)
 											{
 												if (!firstWall.TopViewEdgesIntersected[3].OnLineSegment(secondSideSegment.p1, secondSideSegment.p2, false))
@@ -281,16 +281,16 @@ namespace Brivelin.CyAEC.Elements.Wall
 					// is matched against the 0–1 edge of both walls.
 					if (firstWall.TopViewEdgesIntersected[0].OnLineSegment(secondWall.TopViewEdgesIntersected[0], secondWall.TopViewEdgesIntersected[1], false))
 					{
-						firstStartSegment = WallIntersector.abm(firstWall, 3, true);
-						secondStartSegment = WallIntersector.abm(secondWall, 3, true);
+						firstStartSegment = WallIntersector.GetTopBottomSegment(firstWall, 3, true);
+						secondStartSegment = WallIntersector.GetTopBottomSegment(secondWall, 3, true);
 						if (firstStartSegment != null && secondStartSegment != null)
 						{
 							if (firstStartSegment.p2.OnLineSegment(secondWall.TopViewEdgesIntersected[0], secondWall.TopViewEdgesIntersected[1], false))
 							{
 								if (secondStartSegment.p2.OnLineSegment(firstWall.TopViewEdgesIntersected[0], firstWall.TopViewEdgesIntersected[1], false))
 								{
-									WallSegment firstSideSegment = WallIntersector.abm(firstWall, 0, true);
-									WallSegment secondSideSegment = WallIntersector.abm(secondWall, 0, true);
+									WallSegment firstSideSegment = WallIntersector.GetTopBottomSegment(firstWall, 0, true);
+									WallSegment secondSideSegment = WallIntersector.GetTopBottomSegment(secondWall, 0, true);
 									if (firstSideSegment != null && secondSideSegment != null)
 									{
 										if (!firstWall.TopViewEdgesIntersected[0].OnLineSegment(secondSideSegment.p1, secondSideSegment.p2, false))
@@ -318,16 +318,16 @@ namespace Brivelin.CyAEC.Elements.Wall
 					{
 						if (firstWall.TopViewEdgesIntersected[3].OnLineSegment(secondWall.TopViewEdgesIntersected[2], secondWall.TopViewEdgesIntersected[3], false))
 						{
-							firstStartSegment = WallIntersector.abm(firstWall, 3, true);
-							secondStartSegment = WallIntersector.abm(secondWall, 3, true);
+							firstStartSegment = WallIntersector.GetTopBottomSegment(firstWall, 3, true);
+							secondStartSegment = WallIntersector.GetTopBottomSegment(secondWall, 3, true);
 							if (firstStartSegment != null && secondStartSegment != null)
 							{
 								if (firstStartSegment.p1.OnLineSegment(secondWall.TopViewEdgesIntersected[2], secondWall.TopViewEdgesIntersected[3], false))
 								{
 									if (secondStartSegment.p1.OnLineSegment(firstWall.TopViewEdgesIntersected[2], firstWall.TopViewEdgesIntersected[3], false))
 									{
-										WallSegment firstSideSegment = WallIntersector.abm(firstWall, 2, false);
-										WallSegment secondSideSegment = WallIntersector.abm(secondWall, 2, false);
+										WallSegment firstSideSegment = WallIntersector.GetTopBottomSegment(firstWall, 2, false);
+										WallSegment secondSideSegment = WallIntersector.GetTopBottomSegment(secondWall, 2, false);
 										if (firstSideSegment != null && secondSideSegment != null)
 										{
 											if (!firstWall.TopViewEdgesIntersected[3].OnLineSegment(secondSideSegment.p1, secondSideSegment.p2, false))
@@ -415,13 +415,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 						// afterwards, so an existing segment is never added twice.
 						firstCreated = false;
 						secondCreated = false;
-						firstSide0 = WallIntersector.abm(firstWall, 0, true);
+						firstSide0 = WallIntersector.GetTopBottomSegment(firstWall, 0, true);
 						if (firstSide0 == null)
 						{
 							firstSide0 = WallIntersector.M(firstWall, 0, true);
 							firstCreated = true;
 						}
-						secondSide2 = WallIntersector.abm(secondWall, 2, false);
+						secondSide2 = WallIntersector.GetTopBottomSegment(secondWall, 2, false);
 						if (secondSide2 == null)
 						{
 							secondSide2 = WallIntersector.M(secondWall, 2, false);
@@ -448,13 +448,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 						// the first pair would trigger an attach for a segment that was found.
 						firstCreated = false;
 						secondCreated = false;
-						firstSide2 = WallIntersector.abm(firstWall, 2, false);
+						firstSide2 = WallIntersector.GetTopBottomSegment(firstWall, 2, false);
 						if (firstSide2 == null)
 						{
 							firstSide2 = WallIntersector.M(firstWall, 2, false);
 							firstCreated = true;
 						}
-						secondSide0 = WallIntersector.abm(secondWall, 0, true);
+						secondSide0 = WallIntersector.GetTopBottomSegment(secondWall, 0, true);
 						if (secondSide0 == null)
 						{
 							secondSide0 = WallIntersector.M(secondWall, 0, true);
@@ -510,13 +510,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 						}
 						firstCreated = false;
 						secondCreated = false;
-						firstSide0 = WallIntersector.abm(firstWall, 0, true);
+						firstSide0 = WallIntersector.GetTopBottomSegment(firstWall, 0, true);
 						if (firstSide0 == null)
 						{
 							firstSide0 = WallIntersector.M(firstWall, 0, true);
 							firstCreated = true;
 						}
-						secondSide0 = WallIntersector.abm(secondWall, 0, false);
+						secondSide0 = WallIntersector.GetTopBottomSegment(secondWall, 0, false);
 						if (secondSide0 == null)
 						{
 							secondSide0 = WallIntersector.M(secondWall, 0, false);
@@ -537,13 +537,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 						}
 						firstCreated = false;
 						secondCreated = false;
-						firstSide2 = WallIntersector.abm(firstWall, 2, false);
+						firstSide2 = WallIntersector.GetTopBottomSegment(firstWall, 2, false);
 						if (firstSide2 == null)
 						{
 							firstSide2 = WallIntersector.M(firstWall, 2, false);
 							firstCreated = true;
 						}
-						secondSide2 = WallIntersector.abm(secondWall, 2, true);
+						secondSide2 = WallIntersector.GetTopBottomSegment(secondWall, 2, true);
 						if (secondSide2 == null)
 						{
 							secondSide2 = WallIntersector.M(secondWall, 2, true);
@@ -609,13 +609,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				firstCreated = false;
 				secondCreated = false;
-				firstSide0 = WallIntersector.abm(firstWall, 0, false);
+				firstSide0 = WallIntersector.GetTopBottomSegment(firstWall, 0, false);
 				if (firstSide0 == null)
 				{
 					firstSide0 = WallIntersector.M(firstWall, 0, false);
 					firstCreated = true;
 				}
-				secondSide0 = WallIntersector.abm(secondWall, 0, true);
+				secondSide0 = WallIntersector.GetTopBottomSegment(secondWall, 0, true);
 				if (secondSide0 == null)
 				{
 					secondSide0 = WallIntersector.M(secondWall, 0, true);
@@ -638,13 +638,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				firstCreated = false;
 				secondCreated = false;
-				firstSide2 = WallIntersector.abm(firstWall, 2, true);
+				firstSide2 = WallIntersector.GetTopBottomSegment(firstWall, 2, true);
 				if (firstSide2 == null)
 				{
 					firstSide2 = WallIntersector.M(firstWall, 2, true);
 					firstCreated = true;
 				}
-				secondSide2 = WallIntersector.abm(secondWall, 2, false);
+				secondSide2 = WallIntersector.GetTopBottomSegment(secondWall, 2, false);
 				if (secondSide2 == null)
 				{
 					secondSide2 = WallIntersector.M(secondWall, 2, false);
@@ -696,13 +696,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				firstCreated = false;
 				secondCreated = false;
-				firstSide0 = WallIntersector.abm(firstWall, 0, false);
+				firstSide0 = WallIntersector.GetTopBottomSegment(firstWall, 0, false);
 				if (firstSide0 == null)
 				{
 					firstSide0 = WallIntersector.M(firstWall, 0, false);
 					firstCreated = true;
 				}
-				secondSide2 = WallIntersector.abm(secondWall, 2, true);
+				secondSide2 = WallIntersector.GetTopBottomSegment(secondWall, 2, true);
 				if (secondSide2 == null)
 				{
 					secondSide2 = WallIntersector.M(secondWall, 2, true);
@@ -723,13 +723,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				firstCreated = false;
 				secondCreated = false;
-				firstSide2 = WallIntersector.abm(firstWall, 2, true);
+				firstSide2 = WallIntersector.GetTopBottomSegment(firstWall, 2, true);
 				if (firstSide2 == null)
 				{
 					firstSide2 = WallIntersector.M(firstWall, 2, true);
 					firstCreated = true;
 				}
-				secondSide0 = WallIntersector.abm(secondWall, 0, false);
+				secondSide0 = WallIntersector.GetTopBottomSegment(secondWall, 0, false);
 				if (secondSide0 == null)
 				{
 					secondSide0 = WallIntersector.M(secondWall, 0, false);

@@ -12,7 +12,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 	public sealed partial class WallIntersector
 	{
 		/// <summary>First (or last) segment of a wall side; null when the side has none.</summary>
-		internal static WallSegment abm(BaseWall wall, int side, bool first) { return GetTopBottomSegment(wall, side, first); }
 		private static WallSegment GetWallSegment(BaseWall wall, int side, bool first) { return GetTopBottomSegment(wall, side, first); }
 		private static WallSegment getWallSegment(BaseWall wall, int side, bool first = false) { return GetTopBottomSegment(wall, side, first); }
 		private static WallSegment FirstLastSegment(BaseWall wall, int side, bool first) { return GetTopBottomSegment(wall, side, first); }

@@ -39,8 +39,8 @@ namespace Brivelin.CyAEC.Elements.Wall
         case IntersectionLocation.Beginning:
           // At the beginning, side 0's segment is taken with true and side 2's with false; at the
           // end the flags swap, so miter and miter1 trade roles between the two cases.
-          miter = WallIntersector.abm(wall, 0, true);
-          miter1 = WallIntersector.abm(wall, 2, false);
+          miter = WallIntersector.GetTopBottomSegment(wall, 0, true);
+          miter1 = WallIntersector.GetTopBottomSegment(wall, 2, false);
           // Each of the other wall's sides 0 and 2 is tested against both of this wall's side
           // faces. Which of miter2..miter5 come back non-null decides which branch below runs.
           miter2 = WallIntersector.M(otherWall, 0, (Line2) miter, ref v, false);
@@ -203,8 +203,8 @@ namespace Brivelin.CyAEC.Elements.Wall
         // single-hit branches are ordered miter2, miter4, miter3, miter5, unlike the Beginning
         // case.
         case IntersectionLocation.End:
-          miter = WallIntersector.abm(wall, 0, false);
-          miter1 = WallIntersector.abm(wall, 2, true);
+          miter = WallIntersector.GetTopBottomSegment(wall, 0, false);
+          miter1 = WallIntersector.GetTopBottomSegment(wall, 2, true);
           miter2 = WallIntersector.M(otherWall, 0, (Line2) miter1, ref v, false);
           miter3 = WallIntersector.M(otherWall, 0, (Line2) miter, ref v1, true);
           miter4 = WallIntersector.M(otherWall, 2, (Line2) miter1, ref v2, false);

@@ -27,14 +27,14 @@ namespace Brivelin.CyAEC.Elements.Wall
 			}
 			if (atStart)
 			{
-				// The non-short-circuit | evaluates both counts. abm is then called only when both
+				// The non-short-circuit | evaluates both counts. GetTopBottomSegment is then called only when both
 				// sides have at least one segment.
 				if (wall.WallSides[sideIndex].Segments.Count <= 0 | wall.WallSides[oppositeSideIndex].Segments.Count <= 0)
 				{
 					return false;
 				}
-				WallSegment sideStart = abm(wall, sideIndex, true);
-				WallSegment oppositeEnd = abm(wall, oppositeSideIndex, false);
+				WallSegment sideStart = GetTopBottomSegment(wall, sideIndex, true);
+				WallSegment oppositeEnd = GetTopBottomSegment(wall, oppositeSideIndex, false);
 				// Tests whether the side's start lies on the other wall's face between corners 1
 				// and 2, or on corner 1 itself.
 				if (sideStart.p1.OnLineSegment(other.TopViewEdgesIntersected[1], other.TopViewEdgesIntersected[2], Tolerance) || sideStart.p1.NearEqual(other.TopViewEdgesIntersected[1], Tolerance))
@@ -43,8 +43,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 					// Joining there would make a zero-length corner.
 					if (!(sideStart.p2.NearEqual(other.TopViewEdgesIntersected[1], Tolerance) | sideStart.p1.NearEqual(other.TopViewEdgesIntersected[2], Tolerance)))
 					{
-						WallSegment otherSide0Last = abm(other, 0, false);
-						WallSegment otherSide2First = abm(other, 2, true);
+						WallSegment otherSide0Last = GetTopBottomSegment(other, 0, false);
+						WallSegment otherSide2First = GetTopBottomSegment(other, 2, true);
 						Intersection2.LineIntersectionResult intersection = Intersection2.IntersectionTwoLines(otherSide0Last.p1, otherSide0Last.p2, sideStart.p1, sideStart.p2);
 						if (intersection.Hit)
 						{
@@ -78,8 +78,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 				{
 					if (!(sideStart.p1.NearEqual(other.TopViewEdgesIntersected[0], Tolerance) | sideStart.p2.NearEqual(other.TopViewEdgesIntersected[3], Tolerance)))
 					{
-						WallSegment otherSide2Last = abm(other, 2, false);
-						WallSegment otherSide0First = abm(other, 0, true);
+						WallSegment otherSide2Last = GetTopBottomSegment(other, 2, false);
+						WallSegment otherSide0First = GetTopBottomSegment(other, 0, true);
 						Intersection2.LineIntersectionResult intersection = Intersection2.IntersectionTwoLines(otherSide2Last.p1, otherSide2Last.p2, sideStart.p1, sideStart.p2);
 						if (intersection.Hit)
 						{
@@ -109,14 +109,14 @@ namespace Brivelin.CyAEC.Elements.Wall
 				{
 					return false;
 				}
-				WallSegment sideEnd = abm(wall, sideIndex, false);
-				WallSegment oppositeStart = abm(wall, oppositeSideIndex, true);
+				WallSegment sideEnd = GetTopBottomSegment(wall, sideIndex, false);
+				WallSegment oppositeStart = GetTopBottomSegment(wall, oppositeSideIndex, true);
 				if (sideEnd.p2.OnLineSegment(other.TopViewEdgesIntersected[1], other.TopViewEdgesIntersected[2], Tolerance) || sideEnd.p2.NearEqual(other.TopViewEdgesIntersected[2], Tolerance))
 				{
 					if (!(sideEnd.p2.NearEqual(other.TopViewEdgesIntersected[1], Tolerance) | sideEnd.p1.NearEqual(other.TopViewEdgesIntersected[2], Tolerance)))
 					{
-						WallSegment otherSide2First = abm(other, 2, true);
-						WallSegment otherSide0Last = abm(other, 0, false);
+						WallSegment otherSide2First = GetTopBottomSegment(other, 2, true);
+						WallSegment otherSide0Last = GetTopBottomSegment(other, 0, false);
 						Intersection2.LineIntersectionResult intersection = Intersection2.IntersectionTwoLines(otherSide2First.p1, otherSide2First.p2, sideEnd.p1, sideEnd.p2);
 						if (intersection.Hit)
 						{
@@ -143,8 +143,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 				{
 					if (!(sideEnd.p2.NearEqual(other.TopViewEdgesIntersected[3], Tolerance) | sideEnd.p1.NearEqual(other.TopViewEdgesIntersected[0], Tolerance)))
 					{
-						WallSegment otherSide0First = abm(other, 0, true);
-						WallSegment otherSide2Last = abm(other, 2, false);
+						WallSegment otherSide0First = GetTopBottomSegment(other, 0, true);
+						WallSegment otherSide2Last = GetTopBottomSegment(other, 2, false);
 						Intersection2.LineIntersectionResult intersection = Intersection2.IntersectionTwoLines(otherSide0First.p1, otherSide0First.p2, sideEnd.p1, sideEnd.p2);
 						if (intersection.Hit)
 						{
@@ -220,8 +220,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 				{
 					return false;
 				}
-				WallSegment sideStart = abm(wall, sideIndex, true);
-				WallSegment oppositeEnd = abm(wall, oppositeSideIndex, false);
+				WallSegment sideStart = GetTopBottomSegment(wall, sideIndex, true);
+				WallSegment oppositeEnd = GetTopBottomSegment(wall, oppositeSideIndex, false);
 				WallSegmentList removedSegments = new WallSegmentList();
 				// Visits only the other wall's long sides 0 and 2.
 				for (int otherSide = 0; otherSide < 4; otherSide += 2)
@@ -334,7 +334,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 									// list gives no junction crossing.
 									if (otherSide == 0)
 									{
-										WallSegment frontEdge = abm(other, 2, true);
+										WallSegment frontEdge = GetTopBottomSegment(other, 2, true);
 										crossIntersection = Intersection2.IntersectionTwoLines(oppositeEnd.p1, oppositeEnd.p2, frontEdge.p1, frontEdge.p2);
 										if (!crossIntersection.Hit || crossIntersection.Type != Intersection2.LineIntersectionType.CrossIntersection)
 										{
@@ -360,7 +360,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 											other.WallSides[1].Segments.Clear();
 											break;
 										}
-										frontEdge = abm(other, 2, false);
+										frontEdge = GetTopBottomSegment(other, 2, false);
 										crossIntersection = Intersection2.IntersectionTwoLines(oppositeEnd.p1, oppositeEnd.p2, frontEdge.p1, frontEdge.p2);
 										// The last-segment case needs a clean crossing that lies
 										// ahead of p1. Anything else ends the search with no trim.
@@ -383,7 +383,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 									}
 									// On side 2, side 0's first and last segments serve as end
 									// edges, as in the finish branch below.
-									WallSegment backEdge = abm(other, 0, true);
+									WallSegment backEdge = GetTopBottomSegment(other, 0, true);
 									crossIntersection = Intersection2.IntersectionTwoLines(oppositeEnd.p1, oppositeEnd.p2, backEdge.p1, backEdge.p2);
 									if (!crossIntersection.Hit || crossIntersection.Type != Intersection2.LineIntersectionType.CrossIntersection)
 									{
@@ -405,7 +405,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 										other.WallSides[3].Segments.Clear();
 										break;
 									}
-									backEdge = abm(other, 0, false);
+									backEdge = GetTopBottomSegment(other, 0, false);
 									crossIntersection = Intersection2.IntersectionTwoLines(oppositeEnd.p1, oppositeEnd.p2, backEdge.p1, backEdge.p2);
 									if (!(crossIntersection.Hit && crossIntersection.Type == Intersection2.LineIntersectionType.CrossIntersection && backEdge.p2.SubtractNormalized(backEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(backEdge.p1), Tolerance)))
 									{
@@ -446,8 +446,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 				{
 					return false;
 				}
-				WallSegment sideEnd = abm(wall, sideIndex, false);
-				WallSegment oppositeStart = abm(wall, oppositeSideIndex, true);
+				WallSegment sideEnd = GetTopBottomSegment(wall, sideIndex, false);
+				WallSegment oppositeStart = GetTopBottomSegment(wall, oppositeSideIndex, true);
 				WallSegmentList removedSegments = new WallSegmentList();
 				for (int otherSide = 0; otherSide < 4; otherSide += 2)
 				{
@@ -529,7 +529,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 									}
 									if (otherSide == 0)
 									{
-										WallSegment frontEdge = abm(other, 2, true);
+										WallSegment frontEdge = GetTopBottomSegment(other, 2, true);
 										crossIntersection = Intersection2.IntersectionTwoLines(oppositeStart.p1, oppositeStart.p2, frontEdge.p1, frontEdge.p2);
 										if (!crossIntersection.Hit || crossIntersection.Type != Intersection2.LineIntersectionType.CrossIntersection)
 										{
@@ -550,7 +550,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 											other.WallSides[1].Segments.Clear();
 											break;
 										}
-										frontEdge = abm(other, 2, false);
+										frontEdge = GetTopBottomSegment(other, 2, false);
 										crossIntersection = Intersection2.IntersectionTwoLines(oppositeStart.p1, oppositeStart.p2, frontEdge.p1, frontEdge.p2);
 										if (!(crossIntersection.Hit && crossIntersection.Type == Intersection2.LineIntersectionType.CrossIntersection && frontEdge.p2.SubtractNormalized(frontEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(frontEdge.p1), Tolerance)))
 										{
@@ -572,7 +572,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 									}
 									// For side 2, the finish branch tests side 0's first and last
 									// segments as end edges.
-									WallSegment backEdge = abm(other, 0, true);
+									WallSegment backEdge = GetTopBottomSegment(other, 0, true);
 									crossIntersection = Intersection2.IntersectionTwoLines(oppositeStart.p1, oppositeStart.p2, backEdge.p1, backEdge.p2);
 									if (!crossIntersection.Hit || crossIntersection.Type != Intersection2.LineIntersectionType.CrossIntersection)
 									{
@@ -593,7 +593,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 										other.WallSides[3].Segments.Clear();
 										break;
 									}
-									backEdge = abm(other, 0, false);
+									backEdge = GetTopBottomSegment(other, 0, false);
 									crossIntersection = Intersection2.IntersectionTwoLines(oppositeStart.p1, oppositeStart.p2, backEdge.p1, backEdge.p2);
 									if (!(crossIntersection.Hit && crossIntersection.Type == Intersection2.LineIntersectionType.CrossIntersection && backEdge.p2.SubtractNormalized(backEdge.p1).NearEqual(crossIntersection.IntersectionPoint.SubtractNormalized(backEdge.p1), Tolerance)))
 									{
@@ -633,7 +633,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			for (int side = 0; side < 4; side++)
 			{
 				// Splits append new pieces at the end of the list. Sorting puts each side's
-				// segments back in order along the wall, so abm's first and last picks stay valid.
+				// segments back in order along the wall, so GetTopBottomSegment's first and last picks stay valid.
 				other.WallSides[side].Segments.Sort(new WallSegmentComparer());
 			}
 			return result;
@@ -706,10 +706,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 				case IntersectionLocation.Beginning:
 					if (wall.TopViewEdgesIntersected.IsPointInside(other.TopViewEdgesIntersected[0]) || wall.TopViewEdgesIntersected.IsPointInside(other.TopViewEdgesIntersected[3]))
 					{
-						wallSide0 = abm(wall, 0, true);
-						wallSide2 = abm(wall, 2, false);
-						otherSide0 = abm(other, 0, true);
-						otherSide2 = abm(other, 2, false);
+						wallSide0 = GetTopBottomSegment(wall, 0, true);
+						wallSide2 = GetTopBottomSegment(wall, 2, false);
+						otherSide0 = GetTopBottomSegment(other, 0, true);
+						otherSide2 = GetTopBottomSegment(other, 2, false);
 						// Hit is not checked here. Parallel walls cannot both have their ends
 						// inside each other in a useful way, so the sides are assumed to cross.
 						Intersection2.LineIntersectionResult intersection = Intersection2.IntersectionTwoLines(wallSide0.p1, wallSide0.p2, otherSide2.p1, otherSide2.p2);
@@ -730,10 +730,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 				case IntersectionLocation.End:
 					if (wall.TopViewEdgesIntersected.IsPointInside(other.TopViewEdgesIntersected[1]) || wall.TopViewEdgesIntersected.IsPointInside(other.TopViewEdgesIntersected[2]))
 					{
-						wallSide0 = abm(wall, 0, true);
-						wallSide2 = abm(wall, 2, false);
-						otherSide0 = abm(other, 0, false);
-						otherSide2 = abm(other, 2, true);
+						wallSide0 = GetTopBottomSegment(wall, 0, true);
+						wallSide2 = GetTopBottomSegment(wall, 2, false);
+						otherSide0 = GetTopBottomSegment(other, 0, false);
+						otherSide2 = GetTopBottomSegment(other, 2, true);
 						Intersection2.LineIntersectionResult intersection = Intersection2.IntersectionTwoLines(wallSide0.p1, wallSide0.p2, otherSide0.p1, otherSide0.p2);
 						wallSide0.p1.CopyValuesFrom(intersection.IntersectionPoint);
 						otherSide0.p2.CopyValuesFrom(intersection.IntersectionPoint);
@@ -760,10 +760,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 				case IntersectionLocation.Beginning:
 					if (wall.TopViewEdgesIntersected.IsPointInside(other.TopViewEdgesIntersected[0]) || wall.TopViewEdgesIntersected.IsPointInside(other.TopViewEdgesIntersected[3]))
 					{
-						wallSide0 = abm(wall, 0, false);
-						wallSide2 = abm(wall, 2, true);
-						otherSide0 = abm(other, 0, true);
-						otherSide2 = abm(other, 2, false);
+						wallSide0 = GetTopBottomSegment(wall, 0, false);
+						wallSide2 = GetTopBottomSegment(wall, 2, true);
+						otherSide0 = GetTopBottomSegment(other, 0, true);
+						otherSide2 = GetTopBottomSegment(other, 2, false);
 						Intersection2.LineIntersectionResult intersection = Intersection2.IntersectionTwoLines(wallSide2.p1, wallSide2.p2, otherSide2.p1, otherSide2.p2);
 						wallSide2.p1.CopyValuesFrom(intersection.IntersectionPoint);
 						otherSide2.p2.CopyValuesFrom(intersection.IntersectionPoint);
@@ -780,10 +780,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 				case IntersectionLocation.End:
 					if (wall.TopViewEdgesIntersected.IsPointInside(other.TopViewEdgesIntersected[1]) || wall.TopViewEdgesIntersected.IsPointInside(other.TopViewEdgesIntersected[2]))
 					{
-						wallSide0 = abm(wall, 0, false);
-						wallSide2 = abm(wall, 2, true);
-						otherSide0 = abm(other, 0, false);
-						otherSide2 = abm(other, 2, true);
+						wallSide0 = GetTopBottomSegment(wall, 0, false);
+						wallSide2 = GetTopBottomSegment(wall, 2, true);
+						otherSide0 = GetTopBottomSegment(other, 0, false);
+						otherSide2 = GetTopBottomSegment(other, 2, true);
 						Intersection2.LineIntersectionResult intersection = Intersection2.IntersectionTwoLines(wallSide2.p1, wallSide2.p2, otherSide0.p1, otherSide0.p2);
 						wallSide2.p1.CopyValuesFrom(intersection.IntersectionPoint);
 						otherSide0.p2.CopyValuesFrom(intersection.IntersectionPoint);
@@ -816,8 +816,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 			{
 				if (wall.WallSides[side].Segments.Count > 0)
 				{
-					WallSegment firstSegment = abm(wall, side, true);
-					WallSegment lastSegment = abm(wall, side, false);
+					WallSegment firstSegment = GetTopBottomSegment(wall, side, true);
+					WallSegment lastSegment = GetTopBottomSegment(wall, side, false);
 					for (int corner = 0; corner < 4; corner++)
 					{
 						// The span is tested as a single straight line. Only the first and last
