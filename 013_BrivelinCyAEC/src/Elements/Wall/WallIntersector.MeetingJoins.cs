@@ -815,7 +815,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// <summary>
         /// The beginning is tested before the end, so a wall that touches at both of its ends is
         /// reported as Beginning. Outlines that do not relate at all give None. Any other case is
-        /// decided by abp.
+        /// decided by DetermineLocation.
         /// </summary>
         private static IntersectionLocation T(BaseWall wall, BaseWall other)
         {
@@ -834,7 +834,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 return IntersectionLocation.None;
             }
 
-            return abp(wall, other);
+            return DetermineLocation(wall, other);
         }
 
         /// <summary>
