@@ -77,8 +77,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 		#region Joins
 		private static bool Intersect_ParallelWalls(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return IntersectingWallsAreAligned(wall, location, other, otherLocation); }
 		private static bool Intersect_PerpendicularWalls(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return WallsEndsMatch(wall, location, other, otherLocation); }
-		private static bool HL(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return IntersectMatchingEnds(wall, location, other, otherLocation); }
-		private static bool QL(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return IntersectCornerOnEdge(wall, location, other, otherLocation); }
 		internal static void JoinWallEndToSide(BaseWall wall, IntersectionLocation location, BaseWall endWall, IntersectionLocation endLocation) { IntersectEndWithMiddle(endWall, endLocation, wall, location); }
 
 		/// <summary>Undoes the joint of two parallel walls meeting at their ends: both ends are squared again.</summary>

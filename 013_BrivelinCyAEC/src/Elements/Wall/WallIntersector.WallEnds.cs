@@ -990,19 +990,19 @@ namespace Brivelin.CyAEC.Elements.Wall
             // handler only sees pairs that every earlier one rejected. A handler may change wall
             // sides before it returns true, so moving a handler up or down can change which join
             // is applied.
-            if (HL(w1, l1, w2, l2))
+            if (IntersectMatchingEnds(w1, l1, w2, l2))
             {
                 return true;
             }
 
             // This check is run with the arguments in both orders, because the corner tests single
             // out w1's corners. A match found with w2 as the first wall would otherwise be missed.
-            if (QL(w1, l1, w2, l2))
+            if (IntersectCornerOnEdge(w1, l1, w2, l2))
             {
                 return true;
             }
 
-            if (QL(w2, l2, w1, l1))
+            if (IntersectCornerOnEdge(w2, l2, w1, l1))
             {
                 return true;
             }
