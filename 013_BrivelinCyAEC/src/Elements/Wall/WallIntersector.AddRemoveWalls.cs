@@ -33,7 +33,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 Elements.BaseWall baseWall2 = (Elements.BaseWall)baseObjectCollList[0];
                 IntersectionLocation intersectionLocation2 = L(baseWall2, wall);
 
-                if (OL(wall, intersectionLocation, baseWall2, intersectionLocation2))
+                if (Intersect(wall, intersectionLocation, baseWall2, intersectionLocation2))
                 {
                     // Intersect
 
@@ -287,7 +287,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     // but these intersections should be treated as begin-end
                     if (intersectionLocation3 == IntersectionLocation.Between || intersectionLocation4 == IntersectionLocation.Between)
                     {
-                        if (OL(baseWall5, intersectionLocation3, baseWall6, intersectionLocation4))
+                        if (Intersect(baseWall5, intersectionLocation3, baseWall6, intersectionLocation4))
                         {
                             if (intersectionLocation4 == IntersectionLocation.Between)
                             {
@@ -459,7 +459,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 if (intersectionLocation2 == IntersectionLocation.Beginning && !baseWall2.intersectAtBeginning)
                     return;
 
-                if (NL(baseWall, intersected, baseWall2, intersectionLocation2))
+                if (Intersect(baseWall, intersected, baseWall2, intersectionLocation2))
                 {
                     baseWall.BuildEdgesFromSegments(false);
                     baseWall2.BuildEdgesFromSegments(false);
@@ -532,7 +532,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 M(baseWall, intersected, false);
                 M(baseWall2, intersectionLocation2, false);
 
-                if (NL(baseWall, intersected, baseWall2, intersectionLocation2))
+                if (Intersect(baseWall, intersected, baseWall2, intersectionLocation2))
                 {
                     baseWall.BuildEdgesFromSegments(false);
                     baseWall2.BuildEdgesFromSegments(false);
@@ -578,7 +578,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 baseWall.ConnectFixedIntersection(intersected, baseWall2, intersectionLocation2);
                 baseWall2.ConnectFixedIntersection(intersectionLocation2, baseWall, intersected);
 
-                if (NL(baseWall, intersected, baseWall2, intersectionLocation2))
+                if (Intersect(baseWall, intersected, baseWall2, intersectionLocation2))
                 {
                     baseWall.BuildEdgesFromSegments(false);
                     baseWall2.BuildEdgesFromSegments(false);

@@ -89,8 +89,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 		#endregion
 
 		#region Joins
-		private static bool OL(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return Intersect(wall, location, other, otherLocation); }
-		private static bool NL(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return Intersect(wall, location, other, otherLocation); }
 		private static bool IntersectBothWallBetweenLocation(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return IntersectCrossingWalls(wall, location, other, otherLocation); }
 		private static bool Intersect_OneEndByOneBetween(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return IntersectEndWithMiddle(wall, location, other, otherLocation); }
 		private static bool EL(BaseWall wall, IntersectionLocation location, BaseWall divideWall, IntersectionLocation divideLocation) { return Intersect_WallByDivideRoomWall(wall, location, divideWall, divideLocation); }
