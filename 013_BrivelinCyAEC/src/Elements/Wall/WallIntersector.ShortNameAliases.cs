@@ -91,9 +91,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 		#region Joins
 		private static bool IntersectBothWallBetweenLocation(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return IntersectCrossingWalls(wall, location, other, otherLocation); }
 		private static bool Intersect_OneEndByOneBetween(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return IntersectEndWithMiddle(wall, location, other, otherLocation); }
-		private static bool EL(BaseWall wall, IntersectionLocation location, BaseWall divideWall, IntersectionLocation divideLocation) { return Intersect_WallByDivideRoomWall(wall, location, divideWall, divideLocation); }
 		private static bool Intersect_DivideRoomWall(BaseWall divideWall, IntersectionLocation divideLocation, BaseWall wall, IntersectionLocation location) { return Intersect_WallByDivideRoomWall(wall, location, divideWall, divideLocation); }
-		private static bool ZB(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return IntersectDivideWallsCrossing(wall, location, other, otherLocation); }
 		internal static bool CrossDivideWalls(BaseWall wall, IntersectionLocation location, BaseWall other, IntersectionLocation otherLocation) { return IntersectDivideWallsCrossing(wall, location, other, otherLocation); }
 		#endregion
 	}

@@ -17,10 +17,10 @@ namespace Brivelin.CyAEC.Elements.Wall
         return false;
       if (wallLocation == IntersectionLocation.Between)
         return false;
-      // A divider wall on the receiving side is handled by EL, so the face splitting below only
+      // A divider wall on the receiving side is handled by Intersect_WallByDivideRoomWall, so the face splitting below only
       // applies to ordinary walls.
       if (otherWall is DivideRoomWall)
-        return WallIntersector.EL(wall, wallLocation, otherWall, otherLocation);
+        return WallIntersector.Intersect_WallByDivideRoomWall(wall, wallLocation, otherWall, otherLocation);
       WallSegment miter = (WallSegment) null;
       WallSegment miter1 = (WallSegment) null;
       WallSegment miter2 = (WallSegment) null;
@@ -360,9 +360,9 @@ namespace Brivelin.CyAEC.Elements.Wall
     {
       if (wallLocation != IntersectionLocation.Between && otherLocation != IntersectionLocation.Between)
         return false;
-      // Two divider walls are joined by ZB, which has no side faces to split here.
+      // Two divider walls are joined by IntersectDivideWallsCrossing, which has no side faces to split here.
       if (wall is DivideRoomWall && otherWall is DivideRoomWall)
-        return WallIntersector.ZB(wall, wallLocation, otherWall, otherLocation);
+        return WallIntersector.IntersectDivideWallsCrossing(wall, wallLocation, otherWall, otherLocation);
       Line2 line2_1 = new Line2(wall.CenterLine.p1.x, wall.CenterLine.p1.y, wall.CenterLine.p2.x, wall.CenterLine.p2.y);
       Line2 line2_2 = new Line2(otherWall.CenterLine.p1.x, otherWall.CenterLine.p1.y, otherWall.CenterLine.p2.x, otherWall.CenterLine.p2.y);
       Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines(line2_1, line2_2);
