@@ -859,7 +859,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     // The lookup may give null for a missing wall, but this loop does not check
                     // for it.
                     if (fromChange)
-                        L(baseWall);
+                        ConnectWall(baseWall);
 
                     if (L(baseWall, w) == IntersectionLocation.Between)
                     {
@@ -877,7 +877,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 {
                     foreach (Elements.BaseWall aObject in intersectedWalls)
                     {
-                        CyAEC.Elements.Wall.WallIntersector.L(aObject);
+                        CyAEC.Elements.Wall.WallIntersector.ConnectWall(aObject);
                     }
                 }
 
