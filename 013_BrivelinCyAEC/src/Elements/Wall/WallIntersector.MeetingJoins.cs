@@ -29,8 +29,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                     {
                         return true;
                     }
-                    W(wall, other);
-                    W(other, wall);
+                    UpdateWinIntersection(wall, other);
+                    UpdateWinIntersection(other, wall);
                     // The joined wall is the one that is not touched in its middle.
                     BaseWall joinedWall = otherLocation == IntersectionLocation.Between ? wall : other;
                     IntersectionLocation joinedLocation = otherLocation == IntersectionLocation.Between ? wallLocation : otherLocation;
@@ -247,7 +247,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         // Both walls touched in their middles form a crossing. Only W(wall, other)
                         // is applied and true is returned, with no trimming.
                         case IntersectionLocation.Between:
-                            W(wall, other);
+                            UpdateWinIntersection(wall, other);
                             return true;
                     }
                     break;
@@ -397,7 +397,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                             break;
 
                         case IntersectionLocation.Between:
-                            W(wall, other);
+                            UpdateWinIntersection(wall, other);
                             return true;
                     }
                     break;
@@ -540,8 +540,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                 foreach (BaseWall other in walls)
                 {
                     IntersectionLocation location = L(other, wall);
-                    W(wall, other);
-                    W(other, wall);
+                    UpdateWinIntersection(wall, other);
+                    UpdateWinIntersection(other, wall);
                     intersected = true;
                 }
             }
