@@ -863,7 +863,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                     if (L(baseWall, w) == IntersectionLocation.Between)
                     {
-                        L(baseWall, w, intersectionWall.Location, false);
+                        UpdateIntersection(baseWall, w, intersectionWall.Location, false);
                     }
 
                     M(baseWall, affectedWalls);

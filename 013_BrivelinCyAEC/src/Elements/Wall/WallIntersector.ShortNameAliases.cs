@@ -71,7 +71,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 		private static void M(BaseWall wall, IntersectionLocation location, bool block) { AdjustWall(wall, location, block); }
 		private static void P(BaseWall wall, IntersectionLocation location, bool block) { AdjustWall(wall, location, block); }
 		private static void AdjustWall(BaseWall wall) { ConnectInnerSegments(wall, null); }
-		private static void L(BaseWall wall, BaseWall other, IntersectionLocation location, bool propagate) { UpdateIntersection(wall, other, location, propagate); }
 
 		/// <summary>Records in wall where other meets it (the stricter test first), replacing an older record.</summary>
 		internal static void UpdateWinIntersection(BaseWall wall, BaseWall other)
