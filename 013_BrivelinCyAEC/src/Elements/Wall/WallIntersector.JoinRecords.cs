@@ -43,7 +43,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     // removed record.
                     if (propagate && found && intersectionLocation != IntersectionLocation.None)
                     {
-                        WallIntersector.P(baseWall, intersectionLocation, true);
+                        WallIntersector.AdjustWall(baseWall, intersectionLocation, true);
                     }
                     else
                     {
@@ -61,7 +61,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         }
                         if (locationFree)
                         {
-                            WallIntersector.P(baseWall, intersectionLocation, true);
+                            WallIntersector.AdjustWall(baseWall, intersectionLocation, true);
                         }
                     }
                 }
@@ -92,7 +92,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             // removal.
             if (found && intersectionLocation != IntersectionLocation.None)
             {
-                WallIntersector.P(otherWall, intersectionLocation, true);
+                WallIntersector.AdjustWall(otherWall, intersectionLocation, true);
             }
         }
         
