@@ -529,8 +529,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                     intersectionLocation2 = L(baseWall2, baseWall);
                 }
 
-                M(baseWall, intersected, false);
-                M(baseWall2, intersectionLocation2, false);
+                AdjustWall(baseWall, intersected, false);
+                AdjustWall(baseWall2, intersectionLocation2, false);
 
                 if (Intersect(baseWall, intersected, baseWall2, intersectionLocation2))
                 {
@@ -570,8 +570,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                     intersectionLocation2 = L(baseWall2, baseWall);
                 }
 
-                M(baseWall, intersected, false);
-                M(baseWall2, intersectionLocation2, false);
+                AdjustWall(baseWall, intersected, false);
+                AdjustWall(baseWall2, intersectionLocation2, false);
 
                 // Both walls record the fixed joint with each other's location, so the link stays
                 // the same from either side.

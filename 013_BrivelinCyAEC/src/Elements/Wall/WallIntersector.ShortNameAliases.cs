@@ -68,7 +68,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 		private static void L(BaseWall wall, bool includeLayout, BaseObjectCollList walls) { UpdateInnerEdge(wall, includeLayout, walls); }
 		private static void ApplyIntersectionLengths(BaseWall wall, bool includeLayout, BaseObjectCollList walls) { UpdateInnerEdge(wall, includeLayout, walls); }
 		private static void ApplyIntersections(BaseWall wall, IntersectionLocation location, BaseObjectCollList walls) { P(wall, location, walls); }
-		private static void M(BaseWall wall, IntersectionLocation location, bool block) { AdjustWall(wall, location, block); }
 		private static void AdjustWall(BaseWall wall) { ConnectInnerSegments(wall, null); }
 
 		/// <summary>Records in wall where other meets it (the stricter test first), replacing an older record.</summary>
