@@ -667,7 +667,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     P(w, IntersectionLocation.End, affectedWalls);
 
                 // if from change detect, build instantly
-                L(w, false, affectedWalls);
+                UpdateInnerEdge(w, false, affectedWalls);
 
                 foreach (Elements.BaseWall aObject in affectedWalls)
                 {
@@ -806,7 +806,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             P(w, IntersectionLocation.Between, affectedWalls);
 
             // if from change detected, build instantly
-            L(w, false, affectedWalls);
+            UpdateInnerEdge(w, false, affectedWalls);
 
             foreach (Elements.BaseWall aObject in affectedWalls)
             {
