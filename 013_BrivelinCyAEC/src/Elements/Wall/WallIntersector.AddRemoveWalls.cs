@@ -647,7 +647,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 if (addAdditional)
                 {
                     // add all to intersected walls
-                    L(w, baseObjectCollList, (ArrayList)null);
+                    GatherConnectedWalls(w, baseObjectCollList, (ArrayList)null);
 
                     // because intersectedWalls has been built, so remove myself
                     if (baseObjectCollList.Contains(w))
