@@ -641,7 +641,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 // together with the others.
                 M(w, affectedWalls);
 
-                if (!L(w, baseObjectCollList, true))
+                if (!SetWallIntersection(w, baseObjectCollList, true))
                     return;
 
                 if (addAdditional)
@@ -795,7 +795,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             if (null == baseObjectCollList || 0 == baseObjectCollList.Count)
                 return;
 
-            if (!L(w, baseObjectCollList, true))
+            if (!SetWallIntersection(w, baseObjectCollList, true))
                 return;
 
             if (w.intersectAtBeginning)

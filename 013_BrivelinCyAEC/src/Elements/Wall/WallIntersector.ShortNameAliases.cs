@@ -63,7 +63,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 		private static void M(BaseWall wall, BaseObjectCollList walls) { AddToWallList(wall, walls); }
 		private static void AddAffectedWalls(BaseWall wall, BaseObjectCollList walls) { AddToWallList(wall, walls); }
 		private static void L(BaseWall wall, BaseObjectCollList walls) { RemoveEnclosedWalls(wall, walls); }
-		private static bool L(BaseWall wall, BaseObjectCollList walls, bool onFoil) { return SetWallIntersection(wall, walls, onFoil); }
 		private static void ApplyIntersectionLengths(BaseWall wall, bool includeLayout, BaseObjectCollList walls) { UpdateInnerEdge(wall, includeLayout, walls); }
 		private static void ApplyIntersections(BaseWall wall, IntersectionLocation location, BaseObjectCollList walls) { P(wall, location, walls); }
 		private static void AdjustWall(BaseWall wall) { ConnectInnerSegments(wall, null); }
