@@ -129,7 +129,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
             BaseObjectCollList baseObjectCollList3 = new BaseObjectCollList();
 
-            WallIntersector.L(wall, baseObjectCollList);
+            WallIntersector.RemoveEnclosedWalls(wall, baseObjectCollList);
 
             //////////////////////////////////////
             // special condition is worth to check here
@@ -624,7 +624,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             // Walls that need intersected
             CyCore.Collections.BaseObjectCollList baseObjectCollList = L(w, foil, story, breakNewWall);
 
-            L(w, baseObjectCollList);
+            RemoveEnclosedWalls(w, baseObjectCollList);
 
             // Return if walls aren't found
             if (null == baseObjectCollList || 0 == baseObjectCollList.Count)
@@ -778,7 +778,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             // Walls that need intersected
             CyCore.Collections.BaseObjectCollList baseObjectCollList = L(w, foil, story, false);
 
-            L(w, baseObjectCollList);
+            RemoveEnclosedWalls(w, baseObjectCollList);
 
             // Return if walls aren't found
             if (null == baseObjectCollList || 0 == baseObjectCollList.Count)

@@ -62,7 +62,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 		private static BaseWall L(BaseWall wall, IntersectionLocation location, BaseObjectCollList walls, BaseObjectCollList visited, bool option) { return FindNextWallByAngle(wall, location, walls, visited, option); }
 		private static void M(BaseWall wall, BaseObjectCollList walls) { AddToWallList(wall, walls); }
 		private static void AddAffectedWalls(BaseWall wall, BaseObjectCollList walls) { AddToWallList(wall, walls); }
-		private static void L(BaseWall wall, BaseObjectCollList walls) { RemoveEnclosedWalls(wall, walls); }
 		private static void ApplyIntersectionLengths(BaseWall wall, bool includeLayout, BaseObjectCollList walls) { UpdateInnerEdge(wall, includeLayout, walls); }
 		private static void ApplyIntersections(BaseWall wall, IntersectionLocation location, BaseObjectCollList walls) { P(wall, location, walls); }
 		private static void AdjustWall(BaseWall wall) { ConnectInnerSegments(wall, null); }
