@@ -72,8 +72,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                                     Elements.BaseWall baseWall2 = ((BaseObject)wall).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
                                     if (L(baseWall2, wall) == IntersectionLocation.Between)
                                     {
-                                        M(baseWall, baseObjectCollList2);
-                                        M(baseWall2, baseObjectCollList2);
+                                        AddToWallList(baseWall, baseObjectCollList2);
+                                        AddToWallList(baseWall2, baseObjectCollList2);
                                     }
                                 }
                             }
@@ -84,7 +84,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     if (baseObjectCollList2.Count == 0)
                     {
                         if (baseObjectCollList.Count > 0)
-                            M((BaseWall)baseObjectCollList[0], baseObjectCollList2);
+                            AddToWallList((BaseWall)baseObjectCollList[0], baseObjectCollList2);
                     }
 
                     foreach (Elements.BaseWall baseWall in baseObjectCollList2)
@@ -294,7 +294,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 flag7 = false;
 
                                 // only one can be between
-                                M(baseWall5, baseObjectCollList3);
+                                AddToWallList(baseWall5, baseObjectCollList3);
                             }
 
                             if (intersectionLocation3 == IntersectionLocation.Between)
@@ -447,7 +447,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     return;
                 }
 
-                M(baseWall2, walls);
+                AddToWallList(baseWall2, walls);
 
                 IntersectionLocation intersectionLocation2 = WallIntersector.L(baseWall2, baseWall);
 
@@ -481,7 +481,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         continue;
                     }
 
-                    M(baseWall2, walls);
+                    AddToWallList(baseWall2, walls);
 
                     IntersectionLocation intersectionLocation2 = WallIntersector.L(baseWall2, baseWall);
 
@@ -537,8 +537,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                     baseWall.BuildEdgesFromSegments(false);
                     baseWall2.BuildEdgesFromSegments(false);
 
-                    M(baseWall, baseObjectCollList);
-                    M(baseWall2, baseObjectCollList);
+                    AddToWallList(baseWall, baseObjectCollList);
+                    AddToWallList(baseWall2, baseObjectCollList);
                 }
             }
 
@@ -583,8 +583,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                     baseWall.BuildEdgesFromSegments(false);
                     baseWall2.BuildEdgesFromSegments(false);
 
-                    M(baseWall, baseObjectCollList);
-                    M(baseWall2, baseObjectCollList);
+                    AddToWallList(baseWall, baseObjectCollList);
+                    AddToWallList(baseWall2, baseObjectCollList);
                 }
             }
         }
@@ -639,7 +639,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
                 // Puts the wall into the affected list first, so its outline is cleaned up
                 // together with the others.
-                M(w, affectedWalls);
+                AddToWallList(w, affectedWalls);
 
                 if (!SetWallIntersection(w, baseObjectCollList, true))
                     return;
@@ -866,7 +866,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         UpdateIntersection(baseWall, w, intersectionWall.Location, false);
                     }
 
-                    M(baseWall, affectedWalls);
+                    AddToWallList(baseWall, affectedWalls);
                 }
 
                 L(w, IntersectionLocation.Beginning, flag);
@@ -929,7 +929,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             CyAEC.Elements.Wall.WallIntersector.CreateIntersectedWallsList(w, foil, story, intersectedWalls, null);
 
             // The moved wall is added to the list so it is rebuilt along with its neighbours.
-            M(w, intersectedWalls);
+            AddToWallList(w, intersectedWalls);
 
             foreach (Elements.BaseWall aObject in intersectedWalls)
             {
@@ -958,7 +958,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     Elements.BaseWall w2 = bObj as Elements.BaseWall;
                     if (null != w2)
                     {
-                        M(w2, walls);
+                        AddToWallList(w2, walls);
                     }
                 }
             }
@@ -988,7 +988,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                         {
                                             // Second-level walls already in the first level are
                                             // skipped, so no wall is listed twice.
-                                            M(aObject, walls3);
+                                            AddToWallList(aObject, walls3);
                                         }
                                     }
                                 }
