@@ -239,7 +239,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
                 // A null result means no unvisited neighbour remains at this location, which ends
                 // the walk.
-                baseWall6 = L(baseWall5, intersectionLocation3, baseObjectCollList, baseObjectCollList3, true);
+                baseWall6 = FindNextWallByAngle(baseWall5, intersectionLocation3, baseObjectCollList, baseObjectCollList3, true);
                 if (baseWall6 == null)
                     break;
 
@@ -306,7 +306,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 // When the current wall lies between, the walk skips ahead from
                                 // the neighbour at its other side; with no neighbour left there,
                                 // nothing more can be joined and the method ends.
-                                baseWall6 = L(baseWall6, intersectionLocation4, baseObjectCollList, baseObjectCollList3, true);
+                                baseWall6 = FindNextWallByAngle(baseWall6, intersectionLocation4, baseObjectCollList, baseObjectCollList3, true);
                                 if (baseWall6 == null)
                                     return;
                             }

@@ -463,7 +463,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             int count = 0;
             do
             {
-                next = L(current, currentLocation, walls, visited, true);
+                next = FindNextWallByAngle(current, currentLocation, walls, visited, true);
                 if (next == null)
                 {
                     break;
