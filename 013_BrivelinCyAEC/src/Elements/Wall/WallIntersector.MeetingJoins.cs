@@ -819,12 +819,12 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// </summary>
         private static IntersectionLocation T(BaseWall wall, BaseWall other)
         {
-            if (L(wall, other, true))
+            if (IsEndConnected(wall, other, true))
             {
                 return IntersectionLocation.Beginning;
             }
 
-            if (L(wall, other, false))
+            if (IsEndConnected(wall, other, false))
             {
                 return IntersectionLocation.End;
             }

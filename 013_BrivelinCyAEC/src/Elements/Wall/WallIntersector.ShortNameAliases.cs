@@ -58,7 +58,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 		private static IntersectionLocation HasIntersected(BaseWall wall, BaseWall other) { return GetWallIntersectionLocation(wall, other); }
 		private static IntersectionLocation L(BaseWall wall, BaseWall other, BaseObjectCollList walls, bool inRange) { return GetIntersectionLocation(wall, other, walls, inRange); }
 		private static IntersectionLocation GetIntersectionLocation(BaseWall wall, BaseWall other) { return GetIntersectionLocationW1W2(wall, other, true); }
-		private static bool L(BaseWall wall, BaseWall other, bool atStart) { return IsEndConnected(wall, other, atStart); }
 		private static void AddAffectedWalls(BaseWall wall, BaseObjectCollList walls) { AddToWallList(wall, walls); }
 		private static void ApplyIntersectionLengths(BaseWall wall, bool includeLayout, BaseObjectCollList walls) { UpdateInnerEdge(wall, includeLayout, walls); }
 		private static void ApplyIntersections(BaseWall wall, IntersectionLocation location, BaseObjectCollList walls) { P(wall, location, walls); }
