@@ -209,10 +209,10 @@ namespace Brivelin.CyAEC.Elements.Wall
             // Picks the location where the walk starts: first the local check within range, then
             // without the range limit, and if neither gives a usable end the new wall itself
             // becomes the start with its own location.
-            IntersectionLocation intersectionLocation3 = L(baseWall5, baseWall6, baseObjectCollList, true);
+            IntersectionLocation intersectionLocation3 = GetIntersectionLocation(baseWall5, baseWall6, baseObjectCollList, true);
             if (intersectionLocation3 == IntersectionLocation.None || intersectionLocation3 == IntersectionLocation.Between)
             {
-                intersectionLocation3 = L(baseWall5, baseWall6, baseObjectCollList, false);
+                intersectionLocation3 = GetIntersectionLocation(baseWall5, baseWall6, baseObjectCollList, false);
             }
             if (intersectionLocation3 == IntersectionLocation.None)
             {
@@ -250,17 +250,17 @@ namespace Brivelin.CyAEC.Elements.Wall
                     if (flag6)
                     {
                         // first check both sides for same wall same location
-                        intersectionLocation3 = L(baseWall5, baseWall6, baseObjectCollList, true);
-                        intersectionLocation4 = L(baseWall6, baseWall5, baseObjectCollList, true);
+                        intersectionLocation3 = GetIntersectionLocation(baseWall5, baseWall6, baseObjectCollList, true);
+                        intersectionLocation4 = GetIntersectionLocation(baseWall6, baseWall5, baseObjectCollList, true);
                     }
                     else
                     {
                         // first check both sides for same wall same location
                         // begin and end same in local, try twice with in range 
-                        intersectionLocation3 = L(baseWall5, baseWall6, baseObjectCollList, true);
+                        intersectionLocation3 = GetIntersectionLocation(baseWall5, baseWall6, baseObjectCollList, true);
                         if (intersectionLocation3 == IntersectionLocation.None || intersectionLocation3 == IntersectionLocation.Between)
                         {
-                            intersectionLocation3 = L(baseWall5, baseWall6, baseObjectCollList, false);
+                            intersectionLocation3 = GetIntersectionLocation(baseWall5, baseWall6, baseObjectCollList, false);
                         }
                         if (intersectionLocation3 == IntersectionLocation.None || intersectionLocation3 == IntersectionLocation.Between)
                         {
@@ -270,10 +270,10 @@ namespace Brivelin.CyAEC.Elements.Wall
                         }
 
                         // begin and end same in local, try twice with in range 
-                        intersectionLocation4 = L(baseWall6, baseWall5, baseObjectCollList, true);
+                        intersectionLocation4 = GetIntersectionLocation(baseWall6, baseWall5, baseObjectCollList, true);
                         if (intersectionLocation4 == IntersectionLocation.None || intersectionLocation4 == IntersectionLocation.Between)
                         {
-                            intersectionLocation4 = L(baseWall6, baseWall5, baseObjectCollList, false);
+                            intersectionLocation4 = GetIntersectionLocation(baseWall6, baseWall5, baseObjectCollList, false);
                         }
                         if (intersectionLocation4 == IntersectionLocation.None || intersectionLocation4 == IntersectionLocation.Between)
                         {

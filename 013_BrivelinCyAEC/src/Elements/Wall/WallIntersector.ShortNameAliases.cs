@@ -56,7 +56,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 		private static bool L(BaseWall wall, int side) { return ValidateExtendedWallSide(wall, side); }
 		private static IntersectionLocation L(BaseWall wall, BaseWall other) { return GetWallIntersectionLocation(wall, other); }
 		private static IntersectionLocation HasIntersected(BaseWall wall, BaseWall other) { return GetWallIntersectionLocation(wall, other); }
-		private static IntersectionLocation L(BaseWall wall, BaseWall other, BaseObjectCollList walls, bool inRange) { return GetIntersectionLocation(wall, other, walls, inRange); }
 		private static IntersectionLocation GetIntersectionLocation(BaseWall wall, BaseWall other) { return GetIntersectionLocationW1W2(wall, other, true); }
 		private static void AddAffectedWalls(BaseWall wall, BaseObjectCollList walls) { AddToWallList(wall, walls); }
 		private static void ApplyIntersectionLengths(BaseWall wall, bool includeLayout, BaseObjectCollList walls) { UpdateInnerEdge(wall, includeLayout, walls); }
