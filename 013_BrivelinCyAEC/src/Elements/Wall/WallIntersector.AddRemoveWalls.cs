@@ -31,7 +31,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 // special situation with one wall only
 
                 Elements.BaseWall baseWall2 = (Elements.BaseWall)baseObjectCollList[0];
-                IntersectionLocation intersectionLocation2 = L(baseWall2, wall);
+                IntersectionLocation intersectionLocation2 = GetWallIntersectionLocation(baseWall2, wall);
 
                 if (Intersect(wall, intersectionLocation, baseWall2, intersectionLocation2))
                 {
@@ -62,7 +62,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 {
                     foreach (Elements.BaseWall baseWall in baseObjectCollList)
                     {
-                        IntersectionLocation intersectionLocation2 = L(baseWall, wall);
+                        IntersectionLocation intersectionLocation2 = GetWallIntersectionLocation(baseWall, wall);
                         foreach (IntersectionWall intersectionWall in baseWall.intersectedWalls)
                         {
                             if (intersectionWall.WallGuid != ((BaseObject)wall).ObjectGuid)
@@ -70,7 +70,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 if (intersectionWall.Location == intersectionLocation2)
                                 {
                                     Elements.BaseWall baseWall2 = ((BaseObject)wall).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
-                                    if (L(baseWall2, wall) == IntersectionLocation.Between)
+                                    if (GetWallIntersectionLocation(baseWall2, wall) == IntersectionLocation.Between)
                                     {
                                         AddToWallList(baseWall, baseObjectCollList2);
                                         AddToWallList(baseWall2, baseObjectCollList2);
@@ -97,7 +97,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     else if (1 == baseObjectCollList2.Count)
                     {
                         Elements.BaseWall baseWall2 = (Elements.BaseWall)baseObjectCollList2[0];
-                        IntersectionLocation intersectionLocation2 = L(baseWall2, wall);
+                        IntersectionLocation intersectionLocation2 = GetWallIntersectionLocation(baseWall2, wall);
 
                         if (IntersectEndWithMiddle(baseWall2, intersectionLocation2, wall, intersectionLocation))
                         {
@@ -138,7 +138,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             Elements.BaseWall baseWall3 = null;
             foreach (Elements.BaseWall baseWall in baseObjectCollList)
             {
-                if (L(baseWall, wall) == IntersectionLocation.Between)
+                if (GetWallIntersectionLocation(baseWall, wall) == IntersectionLocation.Between)
                 {
                     baseWall3 = baseWall;
                     break;
@@ -152,7 +152,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
                 foreach (Elements.BaseWall baseWall in baseObjectCollList)
                 {
-                    if (baseWall != wall && baseWall != baseWall3 && L(baseWall3, baseWall) == IntersectionLocation.Between)
+                    if (baseWall != wall && baseWall != baseWall3 && GetWallIntersectionLocation(baseWall3, baseWall) == IntersectionLocation.Between)
                     {
                         flag5 = true;
                         break;
@@ -266,7 +266,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         {
                             // first check both sides for same wall same location
                             // begin and end same in Global
-                            intersectionLocation3 = L(baseWall5, baseWall6);
+                            intersectionLocation3 = GetWallIntersectionLocation(baseWall5, baseWall6);
                         }
 
                         // begin and end same in local, try twice with in range 
@@ -279,7 +279,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         {
                             // first check both sides for same wall same location
                             // begin and end same in Global
-                            intersectionLocation4 = L(baseWall6, baseWall5);
+                            intersectionLocation4 = GetWallIntersectionLocation(baseWall6, baseWall5);
                         }
                     }
 
@@ -384,10 +384,10 @@ namespace Brivelin.CyAEC.Elements.Wall
                                         if (null != baseWall3)
                                         {
                                             // if before between
-                                            IntersectionLocation intersectionLocation2 = L(baseWall3, baseWall2);
+                                            IntersectionLocation intersectionLocation2 = GetWallIntersectionLocation(baseWall3, baseWall2);
                                             if (intersectionLocation2 == IntersectionLocation.Between)
                                             {
-                                                IntersectionLocation intersectionLocation3 = L(baseWall3, baseWall);
+                                                IntersectionLocation intersectionLocation3 = GetWallIntersectionLocation(baseWall3, baseWall);
                                                 if (intersectionLocation3 != IntersectionLocation.Between)
                                                 {
                                                     baseWall3.AddToIntersectedWalls(baseWall2, intersectionLocation3);
@@ -449,7 +449,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                 AddToWallList(baseWall2, walls);
 
-                IntersectionLocation intersectionLocation2 = WallIntersector.L(baseWall2, baseWall);
+                IntersectionLocation intersectionLocation2 = WallIntersector.GetWallIntersectionLocation(baseWall2, baseWall);
 
                 // A partner reached at its end or beginning is skipped when that end is not
                 // allowed to intersect.
@@ -483,7 +483,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                     AddToWallList(baseWall2, walls);
 
-                    IntersectionLocation intersectionLocation2 = WallIntersector.L(baseWall2, baseWall);
+                    IntersectionLocation intersectionLocation2 = WallIntersector.GetWallIntersectionLocation(baseWall2, baseWall);
 
                     if (intersectionLocation2 == IntersectionLocation.End && !baseWall2.intersectAtEnd)
                         continue;
@@ -516,7 +516,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 }
                 if (IntersectionLocation.None == intersected)
                 {
-                    intersected = L(baseWall, baseWall2);
+                    intersected = GetWallIntersectionLocation(baseWall, baseWall2);
                 }
 
                 IntersectionLocation intersectionLocation2 = GetIntersectionLocationW1W2(baseWall2, baseWall, false);
@@ -526,7 +526,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 }
                 if (IntersectionLocation.None == intersectionLocation2)
                 {
-                    intersectionLocation2 = L(baseWall2, baseWall);
+                    intersectionLocation2 = GetWallIntersectionLocation(baseWall2, baseWall);
                 }
 
                 AdjustWall(baseWall, intersected, false);
@@ -557,7 +557,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 }
                 if (IntersectionLocation.None == intersected)
                 {
-                    intersected = L(baseWall, baseWall2);
+                    intersected = GetWallIntersectionLocation(baseWall, baseWall2);
                 }
 
                 IntersectionLocation intersectionLocation2 = GetIntersectionLocationW1W2(baseWall2, baseWall, false);
@@ -567,7 +567,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 }
                 if (IntersectionLocation.None == intersectionLocation2)
                 {
-                    intersectionLocation2 = L(baseWall2, baseWall);
+                    intersectionLocation2 = GetWallIntersectionLocation(baseWall2, baseWall);
                 }
 
                 AdjustWall(baseWall, intersected, false);
@@ -861,7 +861,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     if (fromChange)
                         ConnectWall(baseWall);
 
-                    if (L(baseWall, w) == IntersectionLocation.Between)
+                    if (GetWallIntersectionLocation(baseWall, w) == IntersectionLocation.Between)
                     {
                         UpdateIntersection(baseWall, w, intersectionWall.Location, false);
                     }

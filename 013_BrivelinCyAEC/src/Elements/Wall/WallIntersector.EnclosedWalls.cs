@@ -347,7 +347,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 					BaseWall baseWall = baseC.Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as BaseWall;
 					if (baseWall != null)
 					{
-						IntersectionLocation intersectionLocation = WallIntersector.L(baseWall, baseC);
+						IntersectionLocation intersectionLocation = WallIntersector.GetWallIntersectionLocation(baseWall, baseC);
 						if (intersectionLocation != IntersectionLocation.Between)
 						{
 							foreach (IntersectionWall intersectionWall2 in new ArrayList(baseWall.intersectedWalls))
@@ -361,7 +361,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 										BaseWall baseWall2 = baseC.Document.FindBaseObjectByGuid(intersectionWall2.WallGuid) as BaseWall;
 										if (baseWall2 != null && !(baseWall2 is DivideRoomWall))
 										{
-											IntersectionLocation intersectionLocation2 = WallIntersector.L(baseWall2, baseWall);
+											IntersectionLocation intersectionLocation2 = WallIntersector.GetWallIntersectionLocation(baseWall2, baseWall);
 											if (intersectionLocation2 != IntersectionLocation.Between)
 											{
 												baseObjectCollList.Add(baseWall2);

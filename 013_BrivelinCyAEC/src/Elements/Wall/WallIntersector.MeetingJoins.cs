@@ -468,7 +468,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 {
                     break;
                 }
-                nextLocation = L(next, current);
+                nextLocation = GetWallIntersectionLocation(next, current);
                 if (JoinMeetingWalls(current, next, currentLocation, nextLocation, true, false))
                 {
                     current.BuildEdgesFromSegments(false);
@@ -515,7 +515,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
                 foreach (BaseWall other in walls)
                 {
-                    if (L(other, wall) == IntersectionLocation.Between)
+                    if (GetWallIntersectionLocation(other, wall) == IntersectionLocation.Between)
                     {
                         if (wall is DivideRoomWall || other is DivideRoomWall)
                         {
@@ -539,7 +539,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
                 foreach (BaseWall other in walls)
                 {
-                    IntersectionLocation location = L(other, wall);
+                    IntersectionLocation location = GetWallIntersectionLocation(other, wall);
                     UpdateWinIntersection(wall, other);
                     UpdateWinIntersection(other, wall);
                     intersected = true;
@@ -653,8 +653,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                     BaseWall second = (BaseWall)walls[j];
                     if (first != second)
                     {
-                        IntersectionLocation firstLocation = L(first, second);
-                        IntersectionLocation secondLocation = L(second, first);
+                        IntersectionLocation firstLocation = GetWallIntersectionLocation(first, second);
+                        IntersectionLocation secondLocation = GetWallIntersectionLocation(second, first);
                         if (firstLocation != IntersectionLocation.None && secondLocation != IntersectionLocation.None)
                         {
                             firstIndex = i;
