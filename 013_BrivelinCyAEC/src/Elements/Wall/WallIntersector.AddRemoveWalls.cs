@@ -45,7 +45,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             }
 
             // both side of wall have segments otherwise something wrong!
-            if (!L(wall, 0) || !L(wall, 2))
+            if (!ValidateExtendedWallSide(wall, 0) || !ValidateExtendedWallSide(wall, 2))
                 return;
 
             bool flag = true;
@@ -609,7 +609,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 return;
 
             // check
-            if (!L(w, 0) || !L(w, 2))
+            if (!ValidateExtendedWallSide(w, 0) || !ValidateExtendedWallSide(w, 2))
                 return;
 
             // clear always

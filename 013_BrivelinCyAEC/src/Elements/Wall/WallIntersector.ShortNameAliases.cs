@@ -53,7 +53,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 		#endregion
 
 		#region Walls
-		private static bool L(BaseWall wall, int side) { return ValidateExtendedWallSide(wall, side); }
 		private static IntersectionLocation HasIntersected(BaseWall wall, BaseWall other) { return GetWallIntersectionLocation(wall, other); }
 		private static IntersectionLocation GetIntersectionLocation(BaseWall wall, BaseWall other) { return GetIntersectionLocationW1W2(wall, other, true); }
 		private static void AddAffectedWalls(BaseWall wall, BaseObjectCollList walls) { AddToWallList(wall, walls); }
