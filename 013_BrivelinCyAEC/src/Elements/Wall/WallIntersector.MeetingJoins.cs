@@ -411,7 +411,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             // Parallel walls are handed to K as they are, before the length checks below.
             if (parallel)
             {
-                K(wallLine, otherLine, wallLocation, otherLocation);
+                UpdateIntersection(wallLine, otherLine, wallLocation, otherLocation);
                 return true;
             }
             // Segments shorter than 1e-5 are rejected, since normalizing their direction would not
