@@ -429,12 +429,12 @@ namespace Brivelin.CyAEC.Elements.Wall
             Vector2 otherDirection = otherLine.p2.SubtractNormalized(otherLine.p1);
             // First the intersection is tried with the flag set to true, then with false. M
             // applies the first one found.
-            if (L(wallLine, otherLine, wallDirection, otherDirection, true, ref intersection))
+            if (ValidateCreateUnionSegments(wallLine, otherLine, wallDirection, otherDirection, true, ref intersection))
             {
                 M(wallLine, otherLine, intersection);
                 return true;
             }
-            if (L(wallLine, otherLine, wallDirection, otherDirection, false, ref intersection))
+            if (ValidateCreateUnionSegments(wallLine, otherLine, wallDirection, otherDirection, false, ref intersection))
             {
                 M(wallLine, otherLine, intersection);
                 return true;

@@ -26,7 +26,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 		private static WallSegment M(BaseWall wall, int side, Line2 line, ref Vector2 point, bool getBlident) { return GetSegment(wall, side, line, ref point, getBlident); }
 		private static WallSegment CreateSegmentHead(WallSegment segment, BaseObjectCollList walls, bool startsAtEnd) { return FindNextWallSegment(segment, walls, startsAtEnd); }
 		private static void L(WallSegmentList segments) { CleanUpWallSegmentLength(segments); }
-		private static bool L(WallSegment wallLine, WallSegment otherLine, Vector2 wallDirection, Vector2 otherDirection, bool head, ref Vector2 intersection) { return ValidateCreateUnionSegments(wallLine, otherLine, wallDirection, otherDirection, head, ref intersection); }
 
 		/// <summary>First (or last) segment of a wall side; a new corner-to-corner one, not yet in the side, when it has none.</summary>
 		private static WallSegment M(BaseWall wall, int side, bool first)
