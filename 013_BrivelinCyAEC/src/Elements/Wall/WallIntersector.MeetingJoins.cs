@@ -498,7 +498,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 {
                     for (int side = 0; side < 4; side++)
                     {
-                        L(item.WallSides[side].Segments);
+                        CleanUpWallSegmentLength(item.WallSides[side].Segments);
                     }
                 }
             }

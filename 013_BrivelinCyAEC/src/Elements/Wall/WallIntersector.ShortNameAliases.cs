@@ -25,7 +25,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 		private static WallSegment L(BaseWall wall, int side, Line2 line, bool insideOnly) { return GetSegment(wall, side, line, insideOnly); }
 		private static WallSegment M(BaseWall wall, int side, Line2 line, ref Vector2 point, bool getBlident) { return GetSegment(wall, side, line, ref point, getBlident); }
 		private static WallSegment CreateSegmentHead(WallSegment segment, BaseObjectCollList walls, bool startsAtEnd) { return FindNextWallSegment(segment, walls, startsAtEnd); }
-		private static void L(WallSegmentList segments) { CleanUpWallSegmentLength(segments); }
 
 		/// <summary>First (or last) segment of a wall side; a new corner-to-corner one, not yet in the side, when it has none.</summary>
 		private static WallSegment M(BaseWall wall, int side, bool first)
