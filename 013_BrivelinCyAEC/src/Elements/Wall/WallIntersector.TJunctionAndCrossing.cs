@@ -43,10 +43,10 @@ namespace Brivelin.CyAEC.Elements.Wall
           miter1 = WallIntersector.GetTopBottomSegment(wall, 2, false);
           // Each of the other wall's sides 0 and 2 is tested against both of this wall's side
           // faces. Which of miter2..miter5 come back non-null decides which branch below runs.
-          miter2 = WallIntersector.M(otherWall, 0, (Line2) miter, ref v, false);
-          miter3 = WallIntersector.M(otherWall, 0, (Line2) miter1, ref v1, true);
-          miter4 = WallIntersector.M(otherWall, 2, (Line2) miter, ref v2, false);
-          miter5 = WallIntersector.M(otherWall, 2, (Line2) miter1, ref v3, true);
+          miter2 = WallIntersector.GetSegment(otherWall, 0, (Line2) miter, ref v, false);
+          miter3 = WallIntersector.GetSegment(otherWall, 0, (Line2) miter1, ref v1, true);
+          miter4 = WallIntersector.GetSegment(otherWall, 2, (Line2) miter, ref v2, false);
+          miter5 = WallIntersector.GetSegment(otherWall, 2, (Line2) miter1, ref v3, true);
           // When every face of this wall reaches both faces of the other wall, the walls cross
           // fully, so the four-way split in IntersectCrossingWalls is used instead of a T join.
           if (miter2 != null && miter3 != null && miter4 != null && miter5 != null)
@@ -205,10 +205,10 @@ namespace Brivelin.CyAEC.Elements.Wall
         case IntersectionLocation.End:
           miter = WallIntersector.GetTopBottomSegment(wall, 0, false);
           miter1 = WallIntersector.GetTopBottomSegment(wall, 2, true);
-          miter2 = WallIntersector.M(otherWall, 0, (Line2) miter1, ref v, false);
-          miter3 = WallIntersector.M(otherWall, 0, (Line2) miter, ref v1, true);
-          miter4 = WallIntersector.M(otherWall, 2, (Line2) miter1, ref v2, false);
-          miter5 = WallIntersector.M(otherWall, 2, (Line2) miter, ref v3, true);
+          miter2 = WallIntersector.GetSegment(otherWall, 0, (Line2) miter1, ref v, false);
+          miter3 = WallIntersector.GetSegment(otherWall, 0, (Line2) miter, ref v1, true);
+          miter4 = WallIntersector.GetSegment(otherWall, 2, (Line2) miter1, ref v2, false);
+          miter5 = WallIntersector.GetSegment(otherWall, 2, (Line2) miter, ref v3, true);
           if (miter2 != null && miter3 != null && miter4 != null && miter5 != null)
             return WallIntersector.IntersectCrossingWalls(wall, wallLocation, otherWall, otherLocation);
           if (miter2 != null && miter4 != null)
