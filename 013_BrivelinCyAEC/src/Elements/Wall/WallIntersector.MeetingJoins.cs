@@ -160,8 +160,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 // Fallback with the extra flag set: the candidate nearer to
                                 // boundary.p1 wins. On a tie, side 0 wins. If both are null,
                                 // wallLine stays null and the method later returns false.
-                                WallSegment firstCandidate = L(wall, 0, boundary, true);
-                                WallSegment secondCandidate = L(wall, 2, boundary, true);
+                                WallSegment firstCandidate = GetSegment(wall, 0, boundary, true);
+                                WallSegment secondCandidate = GetSegment(wall, 2, boundary, true);
                                 if (firstCandidate != null && secondCandidate != null)
                                 {
                                     double firstDistance = firstCandidate.GetDistanceTo(boundary.p1);
@@ -209,8 +209,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                             }
                             if (wallLine == null)
                             {
-                                WallSegment firstCandidate = L(wall, 0, boundary, true);
-                                WallSegment secondCandidate = L(wall, 2, boundary, true);
+                                WallSegment firstCandidate = GetSegment(wall, 0, boundary, true);
+                                WallSegment secondCandidate = GetSegment(wall, 2, boundary, true);
                                 if (firstCandidate != null && secondCandidate != null)
                                 {
                                     double firstDistance = firstCandidate.GetDistanceTo(boundary.p2);
@@ -315,8 +315,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                             }
                             if (otherLine == null)
                             {
-                                WallSegment firstCandidate = L(other, 0, boundary, true);
-                                WallSegment secondCandidate = L(other, 2, boundary, true);
+                                WallSegment firstCandidate = GetSegment(other, 0, boundary, true);
+                                WallSegment secondCandidate = GetSegment(other, 2, boundary, true);
                                 if (firstCandidate != null && secondCandidate != null)
                                 {
                                     double firstDistance = firstCandidate.GetDistanceTo(boundary.p1);
@@ -361,8 +361,8 @@ namespace Brivelin.CyAEC.Elements.Wall
                             }
                             if (otherLine == null)
                             {
-                                WallSegment firstCandidate = L(other, 0, boundary, true);
-                                WallSegment secondCandidate = L(other, 2, boundary, true);
+                                WallSegment firstCandidate = GetSegment(other, 0, boundary, true);
+                                WallSegment secondCandidate = GetSegment(other, 2, boundary, true);
                                 if (firstCandidate != null && secondCandidate != null)
                                 {
                                     double firstDistance = firstCandidate.GetDistanceTo(boundary.p2);
