@@ -150,10 +150,10 @@ namespace Brivelin.CyAEC.Elements.Wall
                             boundary = GetTopBottomSegment(other, 0, true);
                             // Side 0 is tried first. Side 2 is used when side 0 finds nothing or
                             // the boundary end lies to its left.
-                            wallLine = L(wall, 0, boundary);
+                            wallLine = GetSegment(wall, 0, boundary);
                             if (wallLine == null || wallLine.OnLeftSide(boundary.p2))
                             {
-                                wallLine = L(wall, 2, boundary);
+                                wallLine = GetSegment(wall, 2, boundary);
                             }
                             if (wallLine == null)
                             {
@@ -202,10 +202,10 @@ namespace Brivelin.CyAEC.Elements.Wall
                             // Mirror of the Beginning case: the boundary comes from the other
                             // wall's side 2, and distances are measured to boundary.p2.
                             boundary = GetTopBottomSegment(other, 2, true);
-                            wallLine = L(wall, 0, boundary);
+                            wallLine = GetSegment(wall, 0, boundary);
                             if (wallLine == null || wallLine.OnLeftSide(boundary.p1))
                             {
-                                wallLine = L(wall, 2, boundary);
+                                wallLine = GetSegment(wall, 2, boundary);
                             }
                             if (wallLine == null)
                             {
@@ -308,10 +308,10 @@ namespace Brivelin.CyAEC.Elements.Wall
                             boundary = GetTopBottomSegment(wall, 2, false);
                             // Side 2 is tried when side 0 finds nothing or the boundary end lies
                             // to its left.
-                            otherLine = L(other, 0, boundary);
+                            otherLine = GetSegment(other, 0, boundary);
                             if (otherLine == null || otherLine.OnLeftSide(boundary.p2))
                             {
-                                otherLine = L(other, 2, boundary);
+                                otherLine = GetSegment(other, 2, boundary);
                             }
                             if (otherLine == null)
                             {
@@ -354,10 +354,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                         case IntersectionLocation.End:
                             boundary = GetTopBottomSegment(wall, 0, false);
-                            otherLine = L(other, 0, boundary);
+                            otherLine = GetSegment(other, 0, boundary);
                             if (otherLine == null || otherLine.OnLeftSide(boundary.p1))
                             {
-                                otherLine = L(other, 2, boundary);
+                                otherLine = GetSegment(other, 2, boundary);
                             }
                             if (otherLine == null)
                             {

@@ -21,7 +21,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 		private static bool SplitSegment(WallSegment previous, WallSegment next, Vector2 point) { return UpdateLine(previous, next, point); }
 		private static WallSegment GetSegment(BaseWall wall, int side, bool first) { return GetTopBottomSegment(wall, side, first); }
 		private static WallSegment FindSegment(BaseWall wall, int side, Vector2 p1, Vector2 p2) { return GetSegment(wall, side, p1, p2); }
-		private static WallSegment L(BaseWall wall, int side, Line2 line) { return GetSegment(wall, side, line); }
 		private static WallSegment CreateSegmentHead(WallSegment segment, BaseObjectCollList walls, bool startsAtEnd) { return FindNextWallSegment(segment, walls, startsAtEnd); }
 
 		/// <summary>First (or last) segment of a wall side; a new corner-to-corner one, not yet in the side, when it has none.</summary>

@@ -370,10 +370,10 @@ namespace Brivelin.CyAEC.Elements.Wall
       // result type, give up before anything is changed.
       if (!lineIntersectionResult.Hit || lineIntersectionResult.Type != Intersection2.LineIntersectionType.Unlimited)
         return false;
-      WallSegment miter1 = WallIntersector.L(wall, 0, line2_2);
-      WallSegment miter2 = WallIntersector.L(wall, 2, line2_2);
-      WallSegment miter3 = WallIntersector.L(otherWall, 0, line2_1);
-      WallSegment miter4 = WallIntersector.L(otherWall, 2, line2_1);
+      WallSegment miter1 = WallIntersector.GetSegment(wall, 0, line2_2);
+      WallSegment miter2 = WallIntersector.GetSegment(wall, 2, line2_2);
+      WallSegment miter3 = WallIntersector.GetSegment(otherWall, 0, line2_1);
+      WallSegment miter4 = WallIntersector.GetSegment(otherWall, 2, line2_1);
       // Every face must find a segment that crosses the other centre line, and the segment must
       // still be in its side's list. Otherwise the method returns false with nothing changed.
       if (miter1 == null || miter2 == null || (miter3 == null || miter4 == null))
