@@ -431,12 +431,12 @@ namespace Brivelin.CyAEC.Elements.Wall
             // applies the first one found.
             if (ValidateCreateUnionSegments(wallLine, otherLine, wallDirection, otherDirection, true, ref intersection))
             {
-                M(wallLine, otherLine, intersection);
+                UpdateLine(wallLine, otherLine, intersection);
                 return true;
             }
             if (ValidateCreateUnionSegments(wallLine, otherLine, wallDirection, otherDirection, false, ref intersection))
             {
-                M(wallLine, otherLine, intersection);
+                UpdateLine(wallLine, otherLine, intersection);
                 return true;
             }
             return false;

@@ -390,10 +390,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							firstSide3 = WallIntersector.M(firstWall, 3, true);
 							secondSide2 = WallIntersector.M(secondWall, 2, false);
-							WallIntersector.M(secondSide2, firstSide3, firstSide3.p1);
+							WallIntersector.UpdateLine(secondSide2, firstSide3, firstSide3.p1);
 							firstSide1 = WallIntersector.M(firstWall, 1, false);
 							secondSide0 = WallIntersector.M(secondWall, 0, true);
-							WallIntersector.M(firstSide1, secondSide0, firstSide1.p2);
+							WallIntersector.UpdateLine(firstSide1, secondSide0, firstSide1.p2);
 							firstWall.WallSides[2].Segments.Clear();
 							secondWall.WallSides[3].Segments.Clear();
 							return;
@@ -402,10 +402,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							firstSide0 = WallIntersector.M(firstWall, 0, true);
 							secondSide1 = WallIntersector.M(secondWall, 1, false);
-							WallIntersector.M(secondSide1, firstSide0, secondSide1.p2);
+							WallIntersector.UpdateLine(secondSide1, firstSide0, secondSide1.p2);
 							firstSide2 = WallIntersector.M(firstWall, 2, false);
 							secondSide3 = WallIntersector.M(secondWall, 3, true);
-							WallIntersector.M(firstSide2, secondSide3, secondSide3.p1);
+							WallIntersector.UpdateLine(firstSide2, secondSide3, secondSide3.p1);
 							firstWall.WallSides[3].Segments.Clear();
 							secondWall.WallSides[2].Segments.Clear();
 							return;
@@ -432,7 +432,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						intersection = Intersection2.IntersectionTwoLines(firstSide0, secondSide2);
 						if (intersection.Hit)
 						{
-							WallIntersector.M(secondSide2, firstSide0, intersection.IntersectionPoint);
+							WallIntersector.UpdateLine(secondSide2, firstSide0, intersection.IntersectionPoint);
 						}
 						// The attach calls come after the intersection step, so a newly created
 						// segment is added with its final endpoint.
@@ -463,7 +463,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						intersection = Intersection2.IntersectionTwoLines(firstSide2, secondSide0);
 						if (intersection.Hit)
 						{
-							WallIntersector.M(firstSide2, secondSide0, intersection.IntersectionPoint);
+							WallIntersector.UpdateLine(firstSide2, secondSide0, intersection.IntersectionPoint);
 						}
 						if (firstCreated)
 						{
@@ -488,10 +488,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							firstSide3 = WallIntersector.M(firstWall, 3, true);
 							secondSide0 = WallIntersector.M(secondWall, 0, false);
-							WallIntersector.M(secondSide0, firstSide3, firstSide3.p1);
+							WallIntersector.UpdateLine(secondSide0, firstSide3, firstSide3.p1);
 							firstSide1 = WallIntersector.M(firstWall, 1, false);
 							secondSide2 = WallIntersector.M(secondWall, 2, true);
-							WallIntersector.M(firstSide1, secondSide2, firstSide1.p2);
+							WallIntersector.UpdateLine(firstSide1, secondSide2, firstSide1.p2);
 							firstWall.WallSides[2].Segments.Clear();
 							secondWall.WallSides[1].Segments.Clear();
 							return;
@@ -500,10 +500,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							firstSide0 = WallIntersector.M(firstWall, 0, true);
 							secondSide3 = WallIntersector.M(secondWall, 3, false);
-							WallIntersector.M(secondSide3, firstSide0, secondSide3.p2);
+							WallIntersector.UpdateLine(secondSide3, firstSide0, secondSide3.p2);
 							firstSide2 = WallIntersector.M(firstWall, 2, false);
 							secondSide1 = WallIntersector.M(secondWall, 1, true);
-							WallIntersector.M(firstSide2, secondSide1, secondSide1.p1);
+							WallIntersector.UpdateLine(firstSide2, secondSide1, secondSide1.p1);
 							firstWall.WallSides[3].Segments.Clear();
 							secondWall.WallSides[0].Segments.Clear();
 							return;
@@ -525,7 +525,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						intersection = Intersection2.IntersectionTwoLines(firstSide0, secondSide0);
 						if (intersection.Hit)
 						{
-							WallIntersector.M(secondSide0, firstSide0, intersection.IntersectionPoint);
+							WallIntersector.UpdateLine(secondSide0, firstSide0, intersection.IntersectionPoint);
 						}
 						if (firstCreated)
 						{
@@ -552,7 +552,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						intersection = Intersection2.IntersectionTwoLines(firstSide2, secondSide2);
 						if (intersection.Hit)
 						{
-							WallIntersector.M(firstSide2, secondSide2, intersection.IntersectionPoint);
+							WallIntersector.UpdateLine(firstSide2, secondSide2, intersection.IntersectionPoint);
 						}
 						if (firstCreated)
 						{
@@ -587,10 +587,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 				{
 					firstSide3 = WallIntersector.M(firstWall, 3, false);
 					secondSide0 = WallIntersector.M(secondWall, 0, true);
-					WallIntersector.M(firstSide3, secondSide0, firstSide3.p2);
+					WallIntersector.UpdateLine(firstSide3, secondSide0, firstSide3.p2);
 					firstSide1 = WallIntersector.M(firstWall, 1, true);
 					secondSide2 = WallIntersector.M(secondWall, 2, false);
-					WallIntersector.M(secondSide2, firstSide1, firstSide1.p1);
+					WallIntersector.UpdateLine(secondSide2, firstSide1, firstSide1.p1);
 					firstWall.WallSides[0].Segments.Clear();
 					secondWall.WallSides[3].Segments.Clear();
 					return;
@@ -599,10 +599,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 				{
 					firstSide0 = WallIntersector.M(firstWall, 0, false);
 					secondSide3 = WallIntersector.M(secondWall, 3, true);
-					WallIntersector.M(firstSide0, secondSide3, secondSide3.p1);
+					WallIntersector.UpdateLine(firstSide0, secondSide3, secondSide3.p1);
 					firstSide2 = WallIntersector.M(firstWall, 2, true);
 					secondSide1 = WallIntersector.M(secondWall, 1, false);
-					WallIntersector.M(secondSide1, firstSide2, secondSide1.p2);
+					WallIntersector.UpdateLine(secondSide1, firstSide2, secondSide1.p2);
 					firstWall.WallSides[1].Segments.Clear();
 					secondWall.WallSides[2].Segments.Clear();
 					return;
@@ -626,7 +626,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 				intersection = Intersection2.IntersectionTwoLines(firstSide0, secondSide0);
 				if (intersection.Hit)
 				{
-					WallIntersector.M(firstSide0, secondSide0, intersection.IntersectionPoint);
+					WallIntersector.UpdateLine(firstSide0, secondSide0, intersection.IntersectionPoint);
 				}
 				if (firstCreated)
 				{
@@ -653,7 +653,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 				intersection = Intersection2.IntersectionTwoLines(firstSide2, secondSide2);
 				if (intersection.Hit)
 				{
-					WallIntersector.M(secondSide2, firstSide2, intersection.IntersectionPoint);
+					WallIntersector.UpdateLine(secondSide2, firstSide2, intersection.IntersectionPoint);
 				}
 				if (firstCreated)
 				{
@@ -674,10 +674,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 				{
 					firstSide1 = WallIntersector.M(firstWall, 1, true);
 					secondSide0 = WallIntersector.M(secondWall, 0, false);
-					WallIntersector.M(secondSide0, firstSide1, firstSide1.p1);
+					WallIntersector.UpdateLine(secondSide0, firstSide1, firstSide1.p1);
 					firstSide3 = WallIntersector.M(firstWall, 3, false);
 					secondSide2 = WallIntersector.M(secondWall, 2, true);
-					WallIntersector.M(firstSide3, secondSide2, firstSide3.p2);
+					WallIntersector.UpdateLine(firstSide3, secondSide2, firstSide3.p2);
 					firstWall.WallSides[0].Segments.Clear();
 					secondWall.WallSides[1].Segments.Clear();
 					return;
@@ -686,10 +686,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 				{
 					firstSide0 = WallIntersector.M(firstWall, 0, false);
 					secondSide1 = WallIntersector.M(secondWall, 1, true);
-					WallIntersector.M(firstSide0, secondSide1, secondSide1.p1);
+					WallIntersector.UpdateLine(firstSide0, secondSide1, secondSide1.p1);
 					firstSide2 = WallIntersector.M(firstWall, 2, true);
 					secondSide3 = WallIntersector.M(secondWall, 3, false);
-					WallIntersector.M(secondSide3, firstSide2, secondSide3.p2);
+					WallIntersector.UpdateLine(secondSide3, firstSide2, secondSide3.p2);
 					firstWall.WallSides[1].Segments.Clear();
 					secondWall.WallSides[0].Segments.Clear();
 					return;
@@ -711,7 +711,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 				intersection = Intersection2.IntersectionTwoLines(firstSide0, secondSide2);
 				if (intersection.Hit)
 				{
-					WallIntersector.M(firstSide0, secondSide2, intersection.IntersectionPoint);
+					WallIntersector.UpdateLine(firstSide0, secondSide2, intersection.IntersectionPoint);
 				}
 				if (firstCreated)
 				{
@@ -738,7 +738,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 				intersection = Intersection2.IntersectionTwoLines(firstSide2, secondSide0);
 				if (intersection.Hit)
 				{
-					WallIntersector.M(secondSide0, firstSide2, intersection.IntersectionPoint);
+					WallIntersector.UpdateLine(secondSide0, firstSide2, intersection.IntersectionPoint);
 				}
 				if (firstCreated)
 				{

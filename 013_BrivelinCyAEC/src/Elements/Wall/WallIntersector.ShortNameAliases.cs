@@ -17,7 +17,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 		private static void AdjustWall(WallSegment previous, WallSegment next) { LinkSegments(previous, next); }
 		private static void HasIntersected(WallSegment previous, WallSegment next) { LinkSegments(previous, next); }
 		private static void RemoveIntersection(WallSegment previous, WallSegment next) { LinkSegments(previous, next); }
-		private static bool M(WallSegment previous, WallSegment next, Vector2 point) { return UpdateLine(previous, next, point); }
 		private static bool SplitSegment(WallSegment previous, WallSegment next, Vector2 point) { return UpdateLine(previous, next, point); }
 		private static WallSegment GetSegment(BaseWall wall, int side, bool first) { return GetTopBottomSegment(wall, side, first); }
 		private static WallSegment FindSegment(BaseWall wall, int side, Vector2 p1, Vector2 p2) { return GetSegment(wall, side, p1, p2); }

@@ -69,15 +69,15 @@ namespace Brivelin.CyAEC.Elements.Wall
               WallIntersector.L(miter4.Previous, wallSegment);
               // The copy is joined to one face of this wall and the original to the other, so the
               // two pieces of the split face meet this wall's two faces.
-              WallIntersector.M(wallSegment, miter, v2);
-              WallIntersector.M(miter1, miter4, v3);
+              WallIntersector.UpdateLine(wallSegment, miter, v2);
+              WallIntersector.UpdateLine(miter1, miter4, v3);
               return true;
             }
             WallSegment wallSegment1 = new WallSegment(miter2.WallSide, miter2.p1, miter2.p2);
             miter2.WallSide.Segments.Insert(miter2.WallSide.Segments.IndexOf(miter2), wallSegment1);
             WallIntersector.L(miter2.Previous, wallSegment1);
-            WallIntersector.M(wallSegment1, miter, v);
-            WallIntersector.M(miter1, miter2, v1);
+            WallIntersector.UpdateLine(wallSegment1, miter, v);
+            WallIntersector.UpdateLine(miter1, miter2, v1);
             return true;
           }
           if (miter3 != null && miter5 != null)
@@ -92,15 +92,15 @@ namespace Brivelin.CyAEC.Elements.Wall
               WallSegment wallSegment = new WallSegment(miter3.WallSide, miter3.p1, miter3.p2);
               miter3.WallSide.Segments.Insert(miter3.WallSide.Segments.IndexOf(miter3), wallSegment);
               WallIntersector.L(miter3.Previous, wallSegment);
-              WallIntersector.M(wallSegment, miter, v);
-              WallIntersector.M(miter1, miter3, v1);
+              WallIntersector.UpdateLine(wallSegment, miter, v);
+              WallIntersector.UpdateLine(miter1, miter3, v1);
               return true;
             }
             WallSegment wallSegment2 = new WallSegment(miter5.WallSide, miter5.p1, miter5.p2);
             miter5.WallSide.Segments.Insert(miter5.WallSide.Segments.IndexOf(miter5), wallSegment2);
             WallIntersector.L(miter5.Previous, wallSegment2);
-            WallIntersector.M(wallSegment2, miter, v2);
-            WallIntersector.M(miter1, miter5, v3);
+            WallIntersector.UpdateLine(wallSegment2, miter, v2);
+            WallIntersector.UpdateLine(miter1, miter5, v3);
             return true;
           }
           // Both of this wall's faces reach only side 0 of the other wall.
@@ -114,13 +114,13 @@ namespace Brivelin.CyAEC.Elements.Wall
               WallSegment wallSegment = new WallSegment(miter2.WallSide, miter2.p1, miter2.p2);
               miter2.WallSide.Segments.Insert(miter2.WallSide.Segments.IndexOf(miter2), wallSegment);
               WallIntersector.L(miter2.Previous, wallSegment);
-              WallIntersector.M(wallSegment, miter, v);
-              WallIntersector.M(miter1, miter2, v1);
+              WallIntersector.UpdateLine(wallSegment, miter, v);
+              WallIntersector.UpdateLine(miter1, miter2, v1);
             }
             else
             {
-              WallIntersector.M(miter2, miter, v);
-              WallIntersector.M(miter1, miter3, v1);
+              WallIntersector.UpdateLine(miter2, miter, v);
+              WallIntersector.UpdateLine(miter1, miter3, v1);
             }
             return true;
           }
@@ -132,13 +132,13 @@ namespace Brivelin.CyAEC.Elements.Wall
               WallSegment wallSegment = new WallSegment(miter4.WallSide, miter4.p1, miter4.p2);
               miter4.WallSide.Segments.Insert(miter4.WallSide.Segments.IndexOf(miter4), wallSegment);
               WallIntersector.L(miter4.Previous, wallSegment);
-              WallIntersector.M(wallSegment, miter, v2);
-              WallIntersector.M(miter1, miter4, v3);
+              WallIntersector.UpdateLine(wallSegment, miter, v2);
+              WallIntersector.UpdateLine(miter1, miter4, v3);
             }
             else
             {
-              WallIntersector.M(miter4, miter, v2);
-              WallIntersector.M(miter1, miter5, v3);
+              WallIntersector.UpdateLine(miter4, miter, v2);
+              WallIntersector.UpdateLine(miter1, miter5, v3);
             }
             return true;
           }
@@ -151,8 +151,8 @@ namespace Brivelin.CyAEC.Elements.Wall
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter1, (Line2) miter2);
             if (lineIntersectionResult.Hit)
             {
-              WallIntersector.M(wallSegment, miter, v);
-              WallIntersector.M(miter1, miter2, lineIntersectionResult.IntersectionPoint);
+              WallIntersector.UpdateLine(wallSegment, miter, v);
+              WallIntersector.UpdateLine(miter1, miter2, lineIntersectionResult.IntersectionPoint);
               return true;
             }
           }
@@ -165,8 +165,8 @@ namespace Brivelin.CyAEC.Elements.Wall
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter, (Line2) miter3);
             if (lineIntersectionResult.Hit)
             {
-              WallIntersector.M(wallSegment, miter, lineIntersectionResult.IntersectionPoint);
-              WallIntersector.M(miter1, miter3, v1);
+              WallIntersector.UpdateLine(wallSegment, miter, lineIntersectionResult.IntersectionPoint);
+              WallIntersector.UpdateLine(miter1, miter3, v1);
               return true;
             }
           }
@@ -179,8 +179,8 @@ namespace Brivelin.CyAEC.Elements.Wall
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter1, (Line2) miter4);
             if (lineIntersectionResult.Hit)
             {
-              WallIntersector.M(wallSegment, miter, v2);
-              WallIntersector.M(miter1, miter4, lineIntersectionResult.IntersectionPoint);
+              WallIntersector.UpdateLine(wallSegment, miter, v2);
+              WallIntersector.UpdateLine(miter1, miter4, lineIntersectionResult.IntersectionPoint);
               return true;
             }
           }
@@ -193,8 +193,8 @@ namespace Brivelin.CyAEC.Elements.Wall
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter, (Line2) miter5);
             if (lineIntersectionResult.Hit)
             {
-              WallIntersector.M(wallSegment, miter, lineIntersectionResult.IntersectionPoint);
-              WallIntersector.M(miter1, miter5, v3);
+              WallIntersector.UpdateLine(wallSegment, miter, lineIntersectionResult.IntersectionPoint);
+              WallIntersector.UpdateLine(miter1, miter5, v3);
               return true;
             }
           }
@@ -220,15 +220,15 @@ namespace Brivelin.CyAEC.Elements.Wall
               WallSegment wallSegment = new WallSegment(miter4.WallSide, miter4.p1, miter4.p2);
               miter4.WallSide.Segments.Insert(miter4.WallSide.Segments.IndexOf(miter4), wallSegment);
               WallIntersector.L(miter4.Previous, wallSegment);
-              WallIntersector.M(wallSegment, miter1, v2);
-              WallIntersector.M(miter, miter4, v3);
+              WallIntersector.UpdateLine(wallSegment, miter1, v2);
+              WallIntersector.UpdateLine(miter, miter4, v3);
               return true;
             }
             WallSegment wallSegment1 = new WallSegment(miter2.WallSide, miter2.p1, miter2.p2);
             miter2.WallSide.Segments.Insert(miter2.WallSide.Segments.IndexOf(miter2), wallSegment1);
             WallIntersector.L(miter2.Previous, wallSegment1);
-            WallIntersector.M(wallSegment1, miter1, v);
-            WallIntersector.M(miter, miter2, v1);
+            WallIntersector.UpdateLine(wallSegment1, miter1, v);
+            WallIntersector.UpdateLine(miter, miter2, v1);
             return true;
           }
           else if (miter3 != null && miter5 != null)
@@ -241,15 +241,15 @@ namespace Brivelin.CyAEC.Elements.Wall
               WallSegment wallSegment = new WallSegment(miter3.WallSide, miter3.p1, miter3.p2);
               miter3.WallSide.Segments.Insert(miter3.WallSide.Segments.IndexOf(miter3), wallSegment);
               WallIntersector.L(miter3.Previous, wallSegment);
-              WallIntersector.M(wallSegment, miter1, v);
-              WallIntersector.M(miter, miter3, v1);
+              WallIntersector.UpdateLine(wallSegment, miter1, v);
+              WallIntersector.UpdateLine(miter, miter3, v1);
               return true;
             }
             WallSegment wallSegment2 = new WallSegment(miter5.WallSide, miter5.p1, miter5.p2);
             miter5.WallSide.Segments.Insert(miter5.WallSide.Segments.IndexOf(miter5), wallSegment2);
             WallIntersector.L(miter5.Previous, wallSegment2);
-            WallIntersector.M(wallSegment2, miter1, v2);
-            WallIntersector.M(miter, miter5, v3);
+            WallIntersector.UpdateLine(wallSegment2, miter1, v2);
+            WallIntersector.UpdateLine(miter, miter5, v3);
             return true;
           }
           else if (miter2 != null && miter3 != null && (miter4 == null && miter5 == null))
@@ -260,13 +260,13 @@ namespace Brivelin.CyAEC.Elements.Wall
               WallSegment wallSegment = new WallSegment(miter2.WallSide, miter2.p1, miter2.p2);
               miter2.WallSide.Segments.Insert(miter2.WallSide.Segments.IndexOf(miter2), wallSegment);
               WallIntersector.L(miter2.Previous, wallSegment);
-              WallIntersector.M(wallSegment, miter1, v);
-              WallIntersector.M(miter, miter2, v1);
+              WallIntersector.UpdateLine(wallSegment, miter1, v);
+              WallIntersector.UpdateLine(miter, miter2, v1);
             }
             else
             {
-              WallIntersector.M(miter2, miter1, v);
-              WallIntersector.M(miter, miter3, v1);
+              WallIntersector.UpdateLine(miter2, miter1, v);
+              WallIntersector.UpdateLine(miter, miter3, v1);
             }
             return true;
           }
@@ -278,13 +278,13 @@ namespace Brivelin.CyAEC.Elements.Wall
               WallSegment wallSegment = new WallSegment(miter4.WallSide, miter4.p1, miter4.p2);
               miter4.WallSide.Segments.Insert(miter4.WallSide.Segments.IndexOf(miter4), wallSegment);
               WallIntersector.L(miter4.Previous, wallSegment);
-              WallIntersector.M(wallSegment, miter1, v2);
-              WallIntersector.M(miter, miter4, v3);
+              WallIntersector.UpdateLine(wallSegment, miter1, v2);
+              WallIntersector.UpdateLine(miter, miter4, v3);
             }
             else
             {
-              WallIntersector.M(miter4, miter1, v2);
-              WallIntersector.M(miter, miter5, v3);
+              WallIntersector.UpdateLine(miter4, miter1, v2);
+              WallIntersector.UpdateLine(miter, miter5, v3);
             }
             return true;
           }
@@ -297,8 +297,8 @@ namespace Brivelin.CyAEC.Elements.Wall
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter, (Line2) miter2);
             if (lineIntersectionResult.Hit)
             {
-              WallIntersector.M(wallSegment, miter1, v);
-              WallIntersector.M(miter, miter2, lineIntersectionResult.IntersectionPoint);
+              WallIntersector.UpdateLine(wallSegment, miter1, v);
+              WallIntersector.UpdateLine(miter, miter2, lineIntersectionResult.IntersectionPoint);
               return true;
             }
           }
@@ -311,8 +311,8 @@ namespace Brivelin.CyAEC.Elements.Wall
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter, (Line2) miter4);
             if (lineIntersectionResult.Hit)
             {
-              WallIntersector.M(wallSegment, miter1, v2);
-              WallIntersector.M(miter, miter4, lineIntersectionResult.IntersectionPoint);
+              WallIntersector.UpdateLine(wallSegment, miter1, v2);
+              WallIntersector.UpdateLine(miter, miter4, lineIntersectionResult.IntersectionPoint);
               return true;
             }
           }
@@ -325,8 +325,8 @@ namespace Brivelin.CyAEC.Elements.Wall
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter1, (Line2) miter3);
             if (lineIntersectionResult.Hit)
             {
-              WallIntersector.M(wallSegment, miter1, lineIntersectionResult.IntersectionPoint);
-              WallIntersector.M(miter, miter3, v1);
+              WallIntersector.UpdateLine(wallSegment, miter1, lineIntersectionResult.IntersectionPoint);
+              WallIntersector.UpdateLine(miter, miter3, v1);
               return true;
             }
           }
@@ -339,8 +339,8 @@ namespace Brivelin.CyAEC.Elements.Wall
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter1, (Line2) miter5);
             if (lineIntersectionResult.Hit)
             {
-              WallIntersector.M(wallSegment, miter1, lineIntersectionResult.IntersectionPoint);
-              WallIntersector.M(miter, miter5, v3);
+              WallIntersector.UpdateLine(wallSegment, miter1, lineIntersectionResult.IntersectionPoint);
+              WallIntersector.UpdateLine(miter, miter5, v3);
               return true;
             }
           }
