@@ -192,7 +192,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 divided = new WallSegment(wallLine.WallSide, wallLine.p1, wallLine.p2);
                                 wallLine.Divided = false;
                                 divided.Divided = true;
-                                L(divided, wallLine.Next);
+                                LinkSegments(divided, wallLine.Next);
                                 int index = wall.WallSides[(int)wallLine.WallSide.Location].Segments.IndexOf(wallLine);
                                 wall.WallSides[(int)wallLine.WallSide.Location].Segments.Insert(index + 1, divided);
                             }
@@ -238,7 +238,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 divided = new WallSegment(wallLine.WallSide, wallLine.p1, wallLine.p2);
                                 wallLine.Divided = false;
                                 divided.Divided = true;
-                                L(divided, wallLine.Next);
+                                LinkSegments(divided, wallLine.Next);
                                 int index = wall.WallSides[(int)wallLine.WallSide.Location].Segments.IndexOf(wallLine);
                                 wall.WallSides[(int)wallLine.WallSide.Location].Segments.Insert(index + 1, divided);
                             }
@@ -344,7 +344,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 divided = new WallSegment(otherLine.WallSide, otherLine.p1, otherLine.p2);
                                 otherLine.Divided = false;
                                 divided.Divided = true;
-                                L(divided, otherLine.Next);
+                                LinkSegments(divided, otherLine.Next);
                                 int index = other.WallSides[(int)otherLine.WallSide.Location].Segments.IndexOf(otherLine);
                                 // Unlike the splits of wall, the copy on the other wall goes
                                 // before the original segment, at the same index.
@@ -390,7 +390,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                                 divided = new WallSegment(otherLine.WallSide, otherLine.p1, otherLine.p2);
                                 otherLine.Divided = false;
                                 divided.Divided = true;
-                                L(divided, otherLine.Next);
+                                LinkSegments(divided, otherLine.Next);
                                 int index = other.WallSides[(int)otherLine.WallSide.Location].Segments.IndexOf(otherLine);
                                 other.WallSides[(int)otherLine.WallSide.Location].Segments.Insert(index, divided);
                             }

@@ -78,8 +78,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 												// p2-side joins pass the side segment first, p1-side
 												// joins pass the end segment first. Keep that order
 												// when editing a branch.
-												WallIntersector.L(firstSideSegment, secondEndSegment);
-												WallIntersector.L(secondSideSegment, firstEndSegment);
+												WallIntersector.LinkSegments(firstSideSegment, secondEndSegment);
+												WallIntersector.LinkSegments(secondSideSegment, firstEndSegment);
 												return true;
 											}
 										}
@@ -113,8 +113,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 												// wall.
 												firstSideSegment.p1.CopyValuesFrom(secondEndSegment.p2);
 												secondSideSegment.p1.CopyValuesFrom(firstEndSegment.p2);
-												WallIntersector.L(firstEndSegment, secondSideSegment);
-												WallIntersector.L(secondEndSegment, firstSideSegment);
+												WallIntersector.LinkSegments(firstEndSegment, secondSideSegment);
+												WallIntersector.LinkSegments(secondEndSegment, firstSideSegment);
 												return true;
 											}
 										}
@@ -152,8 +152,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 											}
 											firstSideSegment.p2.CopyValuesFrom(secondStartSegment.p1);
 											secondSideSegment.p2.CopyValuesFrom(firstEndSegment.p1);
-											WallIntersector.L(firstSideSegment, secondStartSegment);
-											WallIntersector.L(secondSideSegment, firstEndSegment);
+											WallIntersector.LinkSegments(firstSideSegment, secondStartSegment);
+											WallIntersector.LinkSegments(secondSideSegment, firstEndSegment);
 											return true;
 										}
 									}
@@ -186,8 +186,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 												}
 												firstSideSegment.p1.CopyValuesFrom(secondStartSegment.p2);
 												secondSideSegment.p1.CopyValuesFrom(firstEndSegment.p2);
-												WallIntersector.L(secondStartSegment, firstSideSegment);
-												WallIntersector.L(firstEndSegment, secondSideSegment);
+												WallIntersector.LinkSegments(secondStartSegment, firstSideSegment);
+												WallIntersector.LinkSegments(firstEndSegment, secondSideSegment);
 												return true;
 											}
 										}
@@ -230,8 +230,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 											}
 											firstSideSegment.p1.CopyValuesFrom(secondEndSegment.p2);
 											secondSideSegment.p1.CopyValuesFrom(firstStartSegment.p2);
-											WallIntersector.L(firstStartSegment, secondSideSegment);
-											WallIntersector.L(secondEndSegment, firstSideSegment);
+											WallIntersector.LinkSegments(firstStartSegment, secondSideSegment);
+											WallIntersector.LinkSegments(secondEndSegment, firstSideSegment);
 											return true;
 										}
 									}
@@ -264,8 +264,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 												}
 												firstSideSegment.p2.CopyValuesFrom(secondEndSegment.p1);
 												secondSideSegment.p2.CopyValuesFrom(firstStartSegment.p1);
-												WallIntersector.L(firstSideSegment, secondEndSegment);
-												WallIntersector.L(secondSideSegment, firstStartSegment);
+												WallIntersector.LinkSegments(firstSideSegment, secondEndSegment);
+												WallIntersector.LinkSegments(secondSideSegment, firstStartSegment);
 												return true;
 											}
 										}
@@ -306,8 +306,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 										// not affect the result.
 										secondSideSegment.p1.CopyValuesFrom(firstStartSegment.p2);
 										firstSideSegment.p1.CopyValuesFrom(secondStartSegment.p2);
-										WallIntersector.L(firstStartSegment, secondSideSegment);
-										WallIntersector.L(secondStartSegment, firstSideSegment);
+										WallIntersector.LinkSegments(firstStartSegment, secondSideSegment);
+										WallIntersector.LinkSegments(secondStartSegment, firstSideSegment);
 										return true;
 									}
 								}
@@ -340,8 +340,8 @@ namespace Brivelin.CyAEC.Elements.Wall
 											}
 											secondSideSegment.p2.CopyValuesFrom(firstStartSegment.p1);
 											firstSideSegment.p2.CopyValuesFrom(secondStartSegment.p1);
-											WallIntersector.L(firstSideSegment, secondStartSegment);
-											WallIntersector.L(secondSideSegment, firstStartSegment);
+											WallIntersector.LinkSegments(firstSideSegment, secondStartSegment);
+											WallIntersector.LinkSegments(secondSideSegment, firstStartSegment);
 											return true;
 										}
 									}

@@ -13,7 +13,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 	public sealed partial class WallIntersector
 	{
 		#region Segments
-		private static void L(WallSegment previous, WallSegment next) { LinkSegments(previous, next); }
 		private static void AdjustWall(WallSegment previous, WallSegment next) { LinkSegments(previous, next); }
 		private static void HasIntersected(WallSegment previous, WallSegment next) { LinkSegments(previous, next); }
 		private static void RemoveIntersection(WallSegment previous, WallSegment next) { LinkSegments(previous, next); }

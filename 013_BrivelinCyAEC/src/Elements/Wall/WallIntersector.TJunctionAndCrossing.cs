@@ -66,7 +66,7 @@ namespace Brivelin.CyAEC.Elements.Wall
               // the copy on one side of this wall and the original on the other.
               WallSegment wallSegment = new WallSegment(miter4.WallSide, miter4.p1, miter4.p2);
               miter4.WallSide.Segments.Insert(miter4.WallSide.Segments.IndexOf(miter4), wallSegment);
-              WallIntersector.L(miter4.Previous, wallSegment);
+              WallIntersector.LinkSegments(miter4.Previous, wallSegment);
               // The copy is joined to one face of this wall and the original to the other, so the
               // two pieces of the split face meet this wall's two faces.
               WallIntersector.UpdateLine(wallSegment, miter, v2);
@@ -75,7 +75,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             }
             WallSegment wallSegment1 = new WallSegment(miter2.WallSide, miter2.p1, miter2.p2);
             miter2.WallSide.Segments.Insert(miter2.WallSide.Segments.IndexOf(miter2), wallSegment1);
-            WallIntersector.L(miter2.Previous, wallSegment1);
+            WallIntersector.LinkSegments(miter2.Previous, wallSegment1);
             WallIntersector.UpdateLine(wallSegment1, miter, v);
             WallIntersector.UpdateLine(miter1, miter2, v1);
             return true;
@@ -91,14 +91,14 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
               WallSegment wallSegment = new WallSegment(miter3.WallSide, miter3.p1, miter3.p2);
               miter3.WallSide.Segments.Insert(miter3.WallSide.Segments.IndexOf(miter3), wallSegment);
-              WallIntersector.L(miter3.Previous, wallSegment);
+              WallIntersector.LinkSegments(miter3.Previous, wallSegment);
               WallIntersector.UpdateLine(wallSegment, miter, v);
               WallIntersector.UpdateLine(miter1, miter3, v1);
               return true;
             }
             WallSegment wallSegment2 = new WallSegment(miter5.WallSide, miter5.p1, miter5.p2);
             miter5.WallSide.Segments.Insert(miter5.WallSide.Segments.IndexOf(miter5), wallSegment2);
-            WallIntersector.L(miter5.Previous, wallSegment2);
+            WallIntersector.LinkSegments(miter5.Previous, wallSegment2);
             WallIntersector.UpdateLine(wallSegment2, miter, v2);
             WallIntersector.UpdateLine(miter1, miter5, v3);
             return true;
@@ -113,7 +113,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
               WallSegment wallSegment = new WallSegment(miter2.WallSide, miter2.p1, miter2.p2);
               miter2.WallSide.Segments.Insert(miter2.WallSide.Segments.IndexOf(miter2), wallSegment);
-              WallIntersector.L(miter2.Previous, wallSegment);
+              WallIntersector.LinkSegments(miter2.Previous, wallSegment);
               WallIntersector.UpdateLine(wallSegment, miter, v);
               WallIntersector.UpdateLine(miter1, miter2, v1);
             }
@@ -131,7 +131,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
               WallSegment wallSegment = new WallSegment(miter4.WallSide, miter4.p1, miter4.p2);
               miter4.WallSide.Segments.Insert(miter4.WallSide.Segments.IndexOf(miter4), wallSegment);
-              WallIntersector.L(miter4.Previous, wallSegment);
+              WallIntersector.LinkSegments(miter4.Previous, wallSegment);
               WallIntersector.UpdateLine(wallSegment, miter, v2);
               WallIntersector.UpdateLine(miter1, miter4, v3);
             }
@@ -147,7 +147,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             wall.WallSides[3].Segments.Clear();
             WallSegment wallSegment = new WallSegment(miter2.WallSide, miter2.p1, miter2.p2);
             miter2.WallSide.Segments.Insert(miter2.WallSide.Segments.IndexOf(miter2), wallSegment);
-            WallIntersector.L(miter2.Previous, wallSegment);
+            WallIntersector.LinkSegments(miter2.Previous, wallSegment);
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter1, (Line2) miter2);
             if (lineIntersectionResult.Hit)
             {
@@ -161,7 +161,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             wall.WallSides[3].Segments.Clear();
             WallSegment wallSegment = new WallSegment(miter3.WallSide, miter3.p1, miter3.p2);
             miter3.WallSide.Segments.Insert(miter3.WallSide.Segments.IndexOf(miter3), wallSegment);
-            WallIntersector.L(miter3.Previous, wallSegment);
+            WallIntersector.LinkSegments(miter3.Previous, wallSegment);
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter, (Line2) miter3);
             if (lineIntersectionResult.Hit)
             {
@@ -175,7 +175,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             wall.WallSides[3].Segments.Clear();
             WallSegment wallSegment = new WallSegment(miter4.WallSide, miter4.p1, miter4.p2);
             miter4.WallSide.Segments.Insert(miter4.WallSide.Segments.IndexOf(miter4), wallSegment);
-            WallIntersector.L(miter4.Previous, wallSegment);
+            WallIntersector.LinkSegments(miter4.Previous, wallSegment);
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter1, (Line2) miter4);
             if (lineIntersectionResult.Hit)
             {
@@ -189,7 +189,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             wall.WallSides[3].Segments.Clear();
             WallSegment wallSegment = new WallSegment(miter5.WallSide, miter5.p1, miter5.p2);
             miter5.WallSide.Segments.Insert(miter5.WallSide.Segments.IndexOf(miter5), wallSegment);
-            WallIntersector.L(miter5.Previous, wallSegment);
+            WallIntersector.LinkSegments(miter5.Previous, wallSegment);
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter, (Line2) miter5);
             if (lineIntersectionResult.Hit)
             {
@@ -219,14 +219,14 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
               WallSegment wallSegment = new WallSegment(miter4.WallSide, miter4.p1, miter4.p2);
               miter4.WallSide.Segments.Insert(miter4.WallSide.Segments.IndexOf(miter4), wallSegment);
-              WallIntersector.L(miter4.Previous, wallSegment);
+              WallIntersector.LinkSegments(miter4.Previous, wallSegment);
               WallIntersector.UpdateLine(wallSegment, miter1, v2);
               WallIntersector.UpdateLine(miter, miter4, v3);
               return true;
             }
             WallSegment wallSegment1 = new WallSegment(miter2.WallSide, miter2.p1, miter2.p2);
             miter2.WallSide.Segments.Insert(miter2.WallSide.Segments.IndexOf(miter2), wallSegment1);
-            WallIntersector.L(miter2.Previous, wallSegment1);
+            WallIntersector.LinkSegments(miter2.Previous, wallSegment1);
             WallIntersector.UpdateLine(wallSegment1, miter1, v);
             WallIntersector.UpdateLine(miter, miter2, v1);
             return true;
@@ -240,14 +240,14 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
               WallSegment wallSegment = new WallSegment(miter3.WallSide, miter3.p1, miter3.p2);
               miter3.WallSide.Segments.Insert(miter3.WallSide.Segments.IndexOf(miter3), wallSegment);
-              WallIntersector.L(miter3.Previous, wallSegment);
+              WallIntersector.LinkSegments(miter3.Previous, wallSegment);
               WallIntersector.UpdateLine(wallSegment, miter1, v);
               WallIntersector.UpdateLine(miter, miter3, v1);
               return true;
             }
             WallSegment wallSegment2 = new WallSegment(miter5.WallSide, miter5.p1, miter5.p2);
             miter5.WallSide.Segments.Insert(miter5.WallSide.Segments.IndexOf(miter5), wallSegment2);
-            WallIntersector.L(miter5.Previous, wallSegment2);
+            WallIntersector.LinkSegments(miter5.Previous, wallSegment2);
             WallIntersector.UpdateLine(wallSegment2, miter1, v2);
             WallIntersector.UpdateLine(miter, miter5, v3);
             return true;
@@ -259,7 +259,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
               WallSegment wallSegment = new WallSegment(miter2.WallSide, miter2.p1, miter2.p2);
               miter2.WallSide.Segments.Insert(miter2.WallSide.Segments.IndexOf(miter2), wallSegment);
-              WallIntersector.L(miter2.Previous, wallSegment);
+              WallIntersector.LinkSegments(miter2.Previous, wallSegment);
               WallIntersector.UpdateLine(wallSegment, miter1, v);
               WallIntersector.UpdateLine(miter, miter2, v1);
             }
@@ -277,7 +277,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
               WallSegment wallSegment = new WallSegment(miter4.WallSide, miter4.p1, miter4.p2);
               miter4.WallSide.Segments.Insert(miter4.WallSide.Segments.IndexOf(miter4), wallSegment);
-              WallIntersector.L(miter4.Previous, wallSegment);
+              WallIntersector.LinkSegments(miter4.Previous, wallSegment);
               WallIntersector.UpdateLine(wallSegment, miter1, v2);
               WallIntersector.UpdateLine(miter, miter4, v3);
             }
@@ -293,7 +293,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             wall.WallSides[1].Segments.Clear();
             WallSegment wallSegment = new WallSegment(miter2.WallSide, miter2.p1, miter2.p2);
             miter2.WallSide.Segments.Insert(miter2.WallSide.Segments.IndexOf(miter2), wallSegment);
-            WallIntersector.L(miter2.Previous, wallSegment);
+            WallIntersector.LinkSegments(miter2.Previous, wallSegment);
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter, (Line2) miter2);
             if (lineIntersectionResult.Hit)
             {
@@ -307,7 +307,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             wall.WallSides[1].Segments.Clear();
             WallSegment wallSegment = new WallSegment(miter4.WallSide, miter4.p1, miter4.p2);
             miter4.WallSide.Segments.Insert(miter4.WallSide.Segments.IndexOf(miter4), wallSegment);
-            WallIntersector.L(miter4.Previous, wallSegment);
+            WallIntersector.LinkSegments(miter4.Previous, wallSegment);
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter, (Line2) miter4);
             if (lineIntersectionResult.Hit)
             {
@@ -321,7 +321,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             wall.WallSides[1].Segments.Clear();
             WallSegment wallSegment = new WallSegment(miter3.WallSide, miter3.p1, miter3.p2);
             miter3.WallSide.Segments.Insert(miter3.WallSide.Segments.IndexOf(miter3), wallSegment);
-            WallIntersector.L(miter3.Previous, wallSegment);
+            WallIntersector.LinkSegments(miter3.Previous, wallSegment);
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter1, (Line2) miter3);
             if (lineIntersectionResult.Hit)
             {
@@ -335,7 +335,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             wall.WallSides[1].Segments.Clear();
             WallSegment wallSegment = new WallSegment(miter5.WallSide, miter5.p1, miter5.p2);
             miter5.WallSide.Segments.Insert(miter5.WallSide.Segments.IndexOf(miter5), wallSegment);
-            WallIntersector.L(miter5.Previous, wallSegment);
+            WallIntersector.LinkSegments(miter5.Previous, wallSegment);
             Intersection2.LineIntersectionResult lineIntersectionResult = Intersection2.IntersectionTwoLines((Line2) miter1, (Line2) miter5);
             if (lineIntersectionResult.Hit)
             {
@@ -437,8 +437,8 @@ namespace Brivelin.CyAEC.Elements.Wall
         wallSegment3.p2.CopyValuesFrom(vector2_1);
         // L links the first segment to the second as its next. This makes the outline turn from
         // one wall's face onto the other's at each corner.
-        WallIntersector.L(wallSegment1, miter4);
-        WallIntersector.L(wallSegment3, miter1);
+        WallIntersector.LinkSegments(wallSegment1, miter4);
+        WallIntersector.LinkSegments(wallSegment3, miter1);
       }
       else
       {
@@ -446,8 +446,8 @@ namespace Brivelin.CyAEC.Elements.Wall
         miter3.p1.CopyValuesFrom(vector2_1);
         miter1.p1.CopyValuesFrom(vector2_2);
         wallSegment4.p2.CopyValuesFrom(vector2_2);
-        WallIntersector.L(wallSegment1, miter3);
-        WallIntersector.L(wallSegment4, miter1);
+        WallIntersector.LinkSegments(wallSegment1, miter3);
+        WallIntersector.LinkSegments(wallSegment4, miter1);
       }
       // Side 2 of this wall gets the same treatment. It is tested against miter3 as well, so both
       // sides are judged by the same line.
@@ -457,8 +457,8 @@ namespace Brivelin.CyAEC.Elements.Wall
         miter4.p1.CopyValuesFrom(vector2_4);
         miter2.p1.CopyValuesFrom(vector2_3);
         wallSegment3.p2.CopyValuesFrom(vector2_3);
-        WallIntersector.L(wallSegment2, miter4);
-        WallIntersector.L(wallSegment3, miter2);
+        WallIntersector.LinkSegments(wallSegment2, miter4);
+        WallIntersector.LinkSegments(wallSegment3, miter2);
       }
       else
       {
@@ -466,8 +466,8 @@ namespace Brivelin.CyAEC.Elements.Wall
         miter3.p1.CopyValuesFrom(vector2_3);
         miter2.p1.CopyValuesFrom(vector2_4);
         wallSegment4.p2.CopyValuesFrom(vector2_4);
-        WallIntersector.L(wallSegment2, miter3);
-        WallIntersector.L(wallSegment4, miter2);
+        WallIntersector.LinkSegments(wallSegment2, miter3);
+        WallIntersector.LinkSegments(wallSegment4, miter2);
       }
       // The outlines are rebuilt only after all four corners are relinked, because an earlier
       // rebuild would see chains that are only partly joined.

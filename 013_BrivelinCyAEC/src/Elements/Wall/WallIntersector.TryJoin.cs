@@ -52,7 +52,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 							// so the linked ends coincide.
 							otherSide0Last.p2.CopyValuesFrom(intersection.IntersectionPoint);
 							sideStart.p1.CopyValuesFrom(intersection.IntersectionPoint);
-							L(otherSide0Last, sideStart);
+							LinkSegments(otherSide0Last, sideStart);
 							// The other wall's face 1 is covered by this wall once its long side
 							// reaches the crossing, so its outline is dropped.
 							other.WallSides[1].Segments.Clear();
@@ -63,7 +63,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							otherSide2First.p1.CopyValuesFrom(intersection.IntersectionPoint);
 							oppositeEnd.p2.CopyValuesFrom(intersection.IntersectionPoint);
-							L(oppositeEnd, otherSide2First);
+							LinkSegments(oppositeEnd, otherSide2First);
 							// oppositeSideIndex + 1 is the end face next to the opposite side: 0
 							// gives 1 and 2 gives 3. That face is cleared because the cap now
 							// meets the other wall.
@@ -85,7 +85,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							otherSide2Last.p2.CopyValuesFrom(intersection.IntersectionPoint);
 							sideStart.p1.CopyValuesFrom(intersection.IntersectionPoint);
-							L(otherSide2Last, sideStart);
+							LinkSegments(otherSide2Last, sideStart);
 							other.WallSides[3].Segments.Clear();
 							result = true;
 						}
@@ -94,7 +94,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							otherSide0First.p1.CopyValuesFrom(intersection.IntersectionPoint);
 							oppositeEnd.p2.CopyValuesFrom(intersection.IntersectionPoint);
-							L(oppositeEnd, otherSide0First);
+							LinkSegments(oppositeEnd, otherSide0First);
 							wall.WallSides[oppositeSideIndex + 1].Segments.Clear();
 							result = true;
 						}
@@ -122,7 +122,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							otherSide2First.p1.CopyValuesFrom(intersection.IntersectionPoint);
 							sideEnd.p2.CopyValuesFrom(intersection.IntersectionPoint);
-							L(sideEnd, otherSide2First);
+							LinkSegments(sideEnd, otherSide2First);
 							other.WallSides[1].Segments.Clear();
 							result = true;
 						}
@@ -131,7 +131,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							otherSide0Last.p2.CopyValuesFrom(intersection.IntersectionPoint);
 							oppositeStart.p1.CopyValuesFrom(intersection.IntersectionPoint);
-							L(otherSide0Last, oppositeStart);
+							LinkSegments(otherSide0Last, oppositeStart);
 							// Here the cleared face is sideIndex + 1, not oppositeSideIndex + 1 as
 							// in the start branch.
 							wall.WallSides[sideIndex + 1].Segments.Clear();
@@ -150,7 +150,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							otherSide0First.p1.CopyValuesFrom(intersection.IntersectionPoint);
 							sideEnd.p2.CopyValuesFrom(intersection.IntersectionPoint);
-							L(sideEnd, otherSide0First);
+							LinkSegments(sideEnd, otherSide0First);
 							other.WallSides[3].Segments.Clear();
 							result = true;
 						}
@@ -159,7 +159,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 						{
 							otherSide2Last.p2.CopyValuesFrom(intersection.IntersectionPoint);
 							oppositeStart.p1.CopyValuesFrom(intersection.IntersectionPoint);
-							L(otherSide2Last, oppositeStart);
+							LinkSegments(otherSide2Last, oppositeStart);
 							wall.WallSides[sideIndex + 1].Segments.Clear();
 							result = true;
 						}
@@ -245,9 +245,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 							// branch removes it.
 							if (!Util.NearZero(headSegment.Length))
 							{
-								L(segment.Previous, headSegment);
+								LinkSegments(segment.Previous, headSegment);
 								other.WallSides[otherSide].Segments.Add(headSegment);
-								L(headSegment, sideStart);
+								LinkSegments(headSegment, sideStart);
 								removedSegments.Add(segment);
 							}
 							// Set even if the head was too short. The split point was still found,
@@ -264,9 +264,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 								{
 									other.WallSides[otherSide].Segments.Add(tailSegment);
 								}
-								L(tailSegment, segment.Next);
+								LinkSegments(tailSegment, segment.Next);
 								oppositeEnd.p2.CopyValuesFrom(intersection.IntersectionPoint);
-								L(oppositeEnd, tailSegment);
+								LinkSegments(oppositeEnd, tailSegment);
 								// The head branch may already have listed this segment, and
 								// removing it twice is avoided.
 								if (!removedSegments.Contains(segment))
@@ -305,7 +305,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 											crossIndex++;
 											continue;
 										}
-										L(crossTail, crossSegment.Next);
+										LinkSegments(crossTail, crossSegment.Next);
 										other.WallSides[otherSide].Segments.Add(crossTail);
 										removedSegments.Add(segment);
 										removedSegments.Add(crossSegment);
@@ -315,7 +315,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 											crossIndex++;
 											continue;
 										}
-										L(oppositeEnd, crossTail);
+										LinkSegments(oppositeEnd, crossTail);
 										if (sideIndex == 0)
 										{
 											wall.WallSides[3].Segments.Clear();
@@ -348,7 +348,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 										{
 											frontEdge.p1.CopyValuesFrom(crossIntersection.IntersectionPoint);
 											oppositeEnd.p2.CopyValuesFrom(crossIntersection.IntersectionPoint);
-											L(oppositeEnd, frontEdge);
+											LinkSegments(oppositeEnd, frontEdge);
 											if (sideIndex == 0)
 											{
 												wall.WallSides[3].Segments.Clear();
@@ -393,7 +393,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 									{
 										backEdge.p1.CopyValuesFrom(crossIntersection.IntersectionPoint);
 										oppositeEnd.p2.CopyValuesFrom(crossIntersection.IntersectionPoint);
-										L(oppositeEnd, backEdge);
+										LinkSegments(oppositeEnd, backEdge);
 										if (sideIndex == 0)
 										{
 											wall.WallSides[3].Segments.Clear();
@@ -464,10 +464,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 							tailSegment.p1.CopyValuesFrom(sideEnd.p2);
 							if (!Util.NearZero(tailSegment.Length))
 							{
-								L(tailSegment, segment.Next);
+								LinkSegments(tailSegment, segment.Next);
 								other.WallSides[otherSide].Segments.Add(tailSegment);
 								removedSegments.Add(segment);
-								L(sideEnd, tailSegment);
+								LinkSegments(sideEnd, tailSegment);
 							}
 							result = true;
 							Intersection2.LineIntersectionResult intersection = Intersection2.IntersectionTwoLines(oppositeStart.p1, oppositeStart.p2, segment.p1, segment.p2);
@@ -477,9 +477,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 								headSegment.p2.CopyValuesFrom(intersection.IntersectionPoint);
 								if (!Util.NearZero(headSegment.Length))
 								{
-									L(segment.Previous, headSegment);
+									LinkSegments(segment.Previous, headSegment);
 									other.WallSides[otherSide].Segments.Add(headSegment);
-									L(headSegment, oppositeStart);
+									LinkSegments(headSegment, oppositeStart);
 								}
 								// Added without a Contains check, so the segment can be listed
 								// twice. Remove then drops only the first copy it finds.
@@ -509,9 +509,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 										crossHead.p2.CopyValuesFrom(crossIntersection.IntersectionPoint);
 										if (!Util.NearZero(crossHead.Length))
 										{
-											L(crossSegment.Previous, crossHead);
+											LinkSegments(crossSegment.Previous, crossHead);
 											other.WallSides[otherSide].Segments.Add(crossHead);
-											L(crossHead, oppositeStart);
+											LinkSegments(crossHead, oppositeStart);
 										}
 										removedSegments.Add(segment);
 										removedSegments.Add(crossSegment);
@@ -558,7 +558,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 										}
 										frontEdge.p2.CopyValuesFrom(crossIntersection.IntersectionPoint);
 										oppositeStart.p1.CopyValuesFrom(crossIntersection.IntersectionPoint);
-										L(frontEdge, oppositeStart);
+										LinkSegments(frontEdge, oppositeStart);
 										if (sideIndex == 0)
 										{
 											wall.WallSides[1].Segments.Clear();
@@ -601,7 +601,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 									}
 									backEdge.p2.CopyValuesFrom(crossIntersection.IntersectionPoint);
 									oppositeStart.p1.CopyValuesFrom(crossIntersection.IntersectionPoint);
-									L(backEdge, oppositeStart);
+									LinkSegments(backEdge, oppositeStart);
 									if (sideIndex == 0)
 									{
 										wall.WallSides[1].Segments.Clear();
@@ -717,11 +717,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 						otherSide2.p2.CopyValuesFrom(intersection.IntersectionPoint);
 						// Linking runs from the other wall's side into this wall's side, so the
 						// outline continues around the corner.
-						L(otherSide2, wallSide0);
+						LinkSegments(otherSide2, wallSide0);
 						intersection = Intersection2.IntersectionTwoLines(wallSide2.p1, wallSide2.p2, otherSide0.p1, otherSide0.p2);
 						wallSide2.p2.CopyValuesFrom(intersection.IntersectionPoint);
 						otherSide0.p1.CopyValuesFrom(intersection.IntersectionPoint);
-						L(wallSide2, otherSide0);
+						LinkSegments(wallSide2, otherSide0);
 						wall.WallSides[3].Segments.Clear();
 						other.WallSides[3].Segments.Clear();
 						return true;
@@ -737,12 +737,12 @@ namespace Brivelin.CyAEC.Elements.Wall
 						Intersection2.LineIntersectionResult intersection = Intersection2.IntersectionTwoLines(wallSide0.p1, wallSide0.p2, otherSide0.p1, otherSide0.p2);
 						wallSide0.p1.CopyValuesFrom(intersection.IntersectionPoint);
 						otherSide0.p2.CopyValuesFrom(intersection.IntersectionPoint);
-						L(otherSide0, wallSide0);
+						LinkSegments(otherSide0, wallSide0);
 						intersection = Intersection2.IntersectionTwoLines(wallSide2.p1, wallSide2.p2, otherSide2.p1, otherSide2.p2);
 						wallSide2.p2.CopyValuesFrom(intersection.IntersectionPoint);
 						otherSide2.p1.CopyValuesFrom(intersection.IntersectionPoint);
 						// This links wallSide2 to otherSide2, the segment just trimmed.
-						L(wallSide2, otherSide2);
+						LinkSegments(wallSide2, otherSide2);
 						wall.WallSides[3].Segments.Clear();
 						other.WallSides[1].Segments.Clear();
 						return true;
@@ -767,11 +767,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 						Intersection2.LineIntersectionResult intersection = Intersection2.IntersectionTwoLines(wallSide2.p1, wallSide2.p2, otherSide2.p1, otherSide2.p2);
 						wallSide2.p1.CopyValuesFrom(intersection.IntersectionPoint);
 						otherSide2.p2.CopyValuesFrom(intersection.IntersectionPoint);
-						L(otherSide2, wallSide2);
+						LinkSegments(otherSide2, wallSide2);
 						intersection = Intersection2.IntersectionTwoLines(wallSide0.p1, wallSide0.p2, otherSide0.p1, otherSide0.p2);
 						wallSide0.p2.CopyValuesFrom(intersection.IntersectionPoint);
 						otherSide0.p1.CopyValuesFrom(intersection.IntersectionPoint);
-						L(wallSide0, otherSide0);
+						LinkSegments(wallSide0, otherSide0);
 						wall.WallSides[1].Segments.Clear();
 						other.WallSides[3].Segments.Clear();
 						return true;
@@ -787,11 +787,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 						Intersection2.LineIntersectionResult intersection = Intersection2.IntersectionTwoLines(wallSide2.p1, wallSide2.p2, otherSide0.p1, otherSide0.p2);
 						wallSide2.p1.CopyValuesFrom(intersection.IntersectionPoint);
 						otherSide0.p2.CopyValuesFrom(intersection.IntersectionPoint);
-						L(otherSide0, wallSide2);
+						LinkSegments(otherSide0, wallSide2);
 						intersection = Intersection2.IntersectionTwoLines(wallSide0.p1, wallSide0.p2, otherSide2.p1, otherSide2.p2);
 						wallSide0.p2.CopyValuesFrom(intersection.IntersectionPoint);
 						otherSide2.p1.CopyValuesFrom(intersection.IntersectionPoint);
-						L(wallSide0, otherSide2);
+						LinkSegments(wallSide0, otherSide2);
 						wall.WallSides[1].Segments.Clear();
 						other.WallSides[1].Segments.Clear();
 						return true;
