@@ -388,11 +388,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 						// when the lines are nearly parallel.
 						if ((firstWall.TopViewEdgesIntersected[0].NearEqual(secondWall.TopViewEdgesIntersected[3]) && firstWall.TopViewEdgesIntersected[1].NearEqual(secondWall.TopViewEdgesIntersected[0])) || (firstWall.TopViewEdgesIntersected[2].NearEqual(secondWall.TopViewEdgesIntersected[0]) && firstWall.TopViewEdgesIntersected[3].NearEqual(secondWall.TopViewEdgesIntersected[3])))
 						{
-							firstSide3 = WallIntersector.M(firstWall, 3, true);
-							secondSide2 = WallIntersector.M(secondWall, 2, false);
+							firstSide3 = WallIntersector.GetOrCreateEndSegment(firstWall, 3, true);
+							secondSide2 = WallIntersector.GetOrCreateEndSegment(secondWall, 2, false);
 							WallIntersector.UpdateLine(secondSide2, firstSide3, firstSide3.p1);
-							firstSide1 = WallIntersector.M(firstWall, 1, false);
-							secondSide0 = WallIntersector.M(secondWall, 0, true);
+							firstSide1 = WallIntersector.GetOrCreateEndSegment(firstWall, 1, false);
+							secondSide0 = WallIntersector.GetOrCreateEndSegment(secondWall, 0, true);
 							WallIntersector.UpdateLine(firstSide1, secondSide0, firstSide1.p2);
 							firstWall.WallSides[2].Segments.Clear();
 							secondWall.WallSides[3].Segments.Clear();
@@ -400,11 +400,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 						}
 						if ((secondWall.TopViewEdgesIntersected[0].NearEqual(firstWall.TopViewEdgesIntersected[3]) && secondWall.TopViewEdgesIntersected[1].NearEqual(firstWall.TopViewEdgesIntersected[0])) || (secondWall.TopViewEdgesIntersected[2].NearEqual(firstWall.TopViewEdgesIntersected[0]) && secondWall.TopViewEdgesIntersected[3].NearEqual(firstWall.TopViewEdgesIntersected[3])))
 						{
-							firstSide0 = WallIntersector.M(firstWall, 0, true);
-							secondSide1 = WallIntersector.M(secondWall, 1, false);
+							firstSide0 = WallIntersector.GetOrCreateEndSegment(firstWall, 0, true);
+							secondSide1 = WallIntersector.GetOrCreateEndSegment(secondWall, 1, false);
 							WallIntersector.UpdateLine(secondSide1, firstSide0, secondSide1.p2);
-							firstSide2 = WallIntersector.M(firstWall, 2, false);
-							secondSide3 = WallIntersector.M(secondWall, 3, true);
+							firstSide2 = WallIntersector.GetOrCreateEndSegment(firstWall, 2, false);
+							secondSide3 = WallIntersector.GetOrCreateEndSegment(secondWall, 3, true);
 							WallIntersector.UpdateLine(firstSide2, secondSide3, secondSide3.p1);
 							firstWall.WallSides[3].Segments.Clear();
 							secondWall.WallSides[2].Segments.Clear();
@@ -418,13 +418,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 						firstSide0 = WallIntersector.GetTopBottomSegment(firstWall, 0, true);
 						if (firstSide0 == null)
 						{
-							firstSide0 = WallIntersector.M(firstWall, 0, true);
+							firstSide0 = WallIntersector.GetOrCreateEndSegment(firstWall, 0, true);
 							firstCreated = true;
 						}
 						secondSide2 = WallIntersector.GetTopBottomSegment(secondWall, 2, false);
 						if (secondSide2 == null)
 						{
-							secondSide2 = WallIntersector.M(secondWall, 2, false);
+							secondSide2 = WallIntersector.GetOrCreateEndSegment(secondWall, 2, false);
 							secondCreated = true;
 						}
 						// When the lines do not hit (parallel within tolerance), the sides keep
@@ -438,11 +438,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 						// segment is added with its final endpoint.
 						if (firstCreated)
 						{
-							WallIntersector.L(firstSide0, firstWall, 0, true);
+							WallIntersector.InsertEndSegment(firstSide0, firstWall, 0, true);
 						}
 						if (secondCreated)
 						{
-							WallIntersector.L(secondSide2, secondWall, 2, false);
+							WallIntersector.InsertEndSegment(secondSide2, secondWall, 2, false);
 						}
 						// The flags are reset before the second side pair; otherwise a creation on
 						// the first pair would trigger an attach for a segment that was found.
@@ -451,13 +451,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 						firstSide2 = WallIntersector.GetTopBottomSegment(firstWall, 2, false);
 						if (firstSide2 == null)
 						{
-							firstSide2 = WallIntersector.M(firstWall, 2, false);
+							firstSide2 = WallIntersector.GetOrCreateEndSegment(firstWall, 2, false);
 							firstCreated = true;
 						}
 						secondSide0 = WallIntersector.GetTopBottomSegment(secondWall, 0, true);
 						if (secondSide0 == null)
 						{
-							secondSide0 = WallIntersector.M(secondWall, 0, true);
+							secondSide0 = WallIntersector.GetOrCreateEndSegment(secondWall, 0, true);
 							secondCreated = true;
 						}
 						intersection = Intersection2.IntersectionTwoLines(firstSide2, secondSide0);
@@ -467,11 +467,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 						}
 						if (firstCreated)
 						{
-							WallIntersector.L(firstSide2, firstWall, 2, false);
+							WallIntersector.InsertEndSegment(firstSide2, firstWall, 2, false);
 						}
 						if (secondCreated)
 						{
-							WallIntersector.L(secondSide0, secondWall, 0, true);
+							WallIntersector.InsertEndSegment(secondSide0, secondWall, 0, true);
 						}
 						// Sides 3 of both walls are the faces at their beginnings. After the join
 						// they lie inside the corner, so their segments are removed. Sides 0 and 2
@@ -486,11 +486,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 						// wall's end corners 1 and 2 in place of 0 and 3.
 						if ((firstWall.TopViewEdgesIntersected[0].NearEqual(secondWall.TopViewEdgesIntersected[1]) && firstWall.TopViewEdgesIntersected[1].NearEqual(secondWall.TopViewEdgesIntersected[2])) || (firstWall.TopViewEdgesIntersected[3].NearEqual(secondWall.TopViewEdgesIntersected[1]) && firstWall.TopViewEdgesIntersected[2].NearEqual(secondWall.TopViewEdgesIntersected[2])))
 						{
-							firstSide3 = WallIntersector.M(firstWall, 3, true);
-							secondSide0 = WallIntersector.M(secondWall, 0, false);
+							firstSide3 = WallIntersector.GetOrCreateEndSegment(firstWall, 3, true);
+							secondSide0 = WallIntersector.GetOrCreateEndSegment(secondWall, 0, false);
 							WallIntersector.UpdateLine(secondSide0, firstSide3, firstSide3.p1);
-							firstSide1 = WallIntersector.M(firstWall, 1, false);
-							secondSide2 = WallIntersector.M(secondWall, 2, true);
+							firstSide1 = WallIntersector.GetOrCreateEndSegment(firstWall, 1, false);
+							secondSide2 = WallIntersector.GetOrCreateEndSegment(secondWall, 2, true);
 							WallIntersector.UpdateLine(firstSide1, secondSide2, firstSide1.p2);
 							firstWall.WallSides[2].Segments.Clear();
 							secondWall.WallSides[1].Segments.Clear();
@@ -498,11 +498,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 						}
 						if ((secondWall.TopViewEdgesIntersected[3].NearEqual(firstWall.TopViewEdgesIntersected[0]) && secondWall.TopViewEdgesIntersected[2].NearEqual(firstWall.TopViewEdgesIntersected[3])) || (secondWall.TopViewEdgesIntersected[0].NearEqual(firstWall.TopViewEdgesIntersected[0]) && secondWall.TopViewEdgesIntersected[1].NearEqual(firstWall.TopViewEdgesIntersected[3])))
 						{
-							firstSide0 = WallIntersector.M(firstWall, 0, true);
-							secondSide3 = WallIntersector.M(secondWall, 3, false);
+							firstSide0 = WallIntersector.GetOrCreateEndSegment(firstWall, 0, true);
+							secondSide3 = WallIntersector.GetOrCreateEndSegment(secondWall, 3, false);
 							WallIntersector.UpdateLine(secondSide3, firstSide0, secondSide3.p2);
-							firstSide2 = WallIntersector.M(firstWall, 2, false);
-							secondSide1 = WallIntersector.M(secondWall, 1, true);
+							firstSide2 = WallIntersector.GetOrCreateEndSegment(firstWall, 2, false);
+							secondSide1 = WallIntersector.GetOrCreateEndSegment(secondWall, 1, true);
 							WallIntersector.UpdateLine(firstSide2, secondSide1, secondSide1.p1);
 							firstWall.WallSides[3].Segments.Clear();
 							secondWall.WallSides[0].Segments.Clear();
@@ -513,13 +513,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 						firstSide0 = WallIntersector.GetTopBottomSegment(firstWall, 0, true);
 						if (firstSide0 == null)
 						{
-							firstSide0 = WallIntersector.M(firstWall, 0, true);
+							firstSide0 = WallIntersector.GetOrCreateEndSegment(firstWall, 0, true);
 							firstCreated = true;
 						}
 						secondSide0 = WallIntersector.GetTopBottomSegment(secondWall, 0, false);
 						if (secondSide0 == null)
 						{
-							secondSide0 = WallIntersector.M(secondWall, 0, false);
+							secondSide0 = WallIntersector.GetOrCreateEndSegment(secondWall, 0, false);
 							secondCreated = true;
 						}
 						intersection = Intersection2.IntersectionTwoLines(firstSide0, secondSide0);
@@ -529,24 +529,24 @@ namespace Brivelin.CyAEC.Elements.Wall
 						}
 						if (firstCreated)
 						{
-							WallIntersector.L(firstSide0, firstWall, 0, true);
+							WallIntersector.InsertEndSegment(firstSide0, firstWall, 0, true);
 						}
 						if (secondCreated)
 						{
-							WallIntersector.L(secondSide0, secondWall, 0, false);
+							WallIntersector.InsertEndSegment(secondSide0, secondWall, 0, false);
 						}
 						firstCreated = false;
 						secondCreated = false;
 						firstSide2 = WallIntersector.GetTopBottomSegment(firstWall, 2, false);
 						if (firstSide2 == null)
 						{
-							firstSide2 = WallIntersector.M(firstWall, 2, false);
+							firstSide2 = WallIntersector.GetOrCreateEndSegment(firstWall, 2, false);
 							firstCreated = true;
 						}
 						secondSide2 = WallIntersector.GetTopBottomSegment(secondWall, 2, true);
 						if (secondSide2 == null)
 						{
-							secondSide2 = WallIntersector.M(secondWall, 2, true);
+							secondSide2 = WallIntersector.GetOrCreateEndSegment(secondWall, 2, true);
 							secondCreated = true;
 						}
 						intersection = Intersection2.IntersectionTwoLines(firstSide2, secondSide2);
@@ -556,11 +556,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 						}
 						if (firstCreated)
 						{
-							WallIntersector.L(firstSide2, firstWall, 2, false);
+							WallIntersector.InsertEndSegment(firstSide2, firstWall, 2, false);
 						}
 						if (secondCreated)
 						{
-							WallIntersector.L(secondSide2, secondWall, 2, true);
+							WallIntersector.InsertEndSegment(secondSide2, secondWall, 2, true);
 						}
 						// The first wall loses its beginning face (side 3) and the second wall
 						// loses its end face (side 1).
@@ -585,11 +585,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 				// against the second wall's start corners.
 				if ((firstWall.TopViewEdgesIntersected[3].NearEqual(secondWall.TopViewEdgesIntersected[0]) && firstWall.TopViewEdgesIntersected[2].NearEqual(secondWall.TopViewEdgesIntersected[3])) || (firstWall.TopViewEdgesIntersected[0].NearEqual(secondWall.TopViewEdgesIntersected[0]) && firstWall.TopViewEdgesIntersected[1].NearEqual(secondWall.TopViewEdgesIntersected[3])))
 				{
-					firstSide3 = WallIntersector.M(firstWall, 3, false);
-					secondSide0 = WallIntersector.M(secondWall, 0, true);
+					firstSide3 = WallIntersector.GetOrCreateEndSegment(firstWall, 3, false);
+					secondSide0 = WallIntersector.GetOrCreateEndSegment(secondWall, 0, true);
 					WallIntersector.UpdateLine(firstSide3, secondSide0, firstSide3.p2);
-					firstSide1 = WallIntersector.M(firstWall, 1, true);
-					secondSide2 = WallIntersector.M(secondWall, 2, false);
+					firstSide1 = WallIntersector.GetOrCreateEndSegment(firstWall, 1, true);
+					secondSide2 = WallIntersector.GetOrCreateEndSegment(secondWall, 2, false);
 					WallIntersector.UpdateLine(secondSide2, firstSide1, firstSide1.p1);
 					firstWall.WallSides[0].Segments.Clear();
 					secondWall.WallSides[3].Segments.Clear();
@@ -597,11 +597,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				if ((secondWall.TopViewEdgesIntersected[0].NearEqual(firstWall.TopViewEdgesIntersected[1]) && secondWall.TopViewEdgesIntersected[1].NearEqual(firstWall.TopViewEdgesIntersected[2])) || (secondWall.TopViewEdgesIntersected[3].NearEqual(firstWall.TopViewEdgesIntersected[1]) && secondWall.TopViewEdgesIntersected[2].NearEqual(firstWall.TopViewEdgesIntersected[2])))
 				{
-					firstSide0 = WallIntersector.M(firstWall, 0, false);
-					secondSide3 = WallIntersector.M(secondWall, 3, true);
+					firstSide0 = WallIntersector.GetOrCreateEndSegment(firstWall, 0, false);
+					secondSide3 = WallIntersector.GetOrCreateEndSegment(secondWall, 3, true);
 					WallIntersector.UpdateLine(firstSide0, secondSide3, secondSide3.p1);
-					firstSide2 = WallIntersector.M(firstWall, 2, true);
-					secondSide1 = WallIntersector.M(secondWall, 1, false);
+					firstSide2 = WallIntersector.GetOrCreateEndSegment(firstWall, 2, true);
+					secondSide1 = WallIntersector.GetOrCreateEndSegment(secondWall, 1, false);
 					WallIntersector.UpdateLine(secondSide1, firstSide2, secondSide1.p2);
 					firstWall.WallSides[1].Segments.Clear();
 					secondWall.WallSides[2].Segments.Clear();
@@ -612,13 +612,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 				firstSide0 = WallIntersector.GetTopBottomSegment(firstWall, 0, false);
 				if (firstSide0 == null)
 				{
-					firstSide0 = WallIntersector.M(firstWall, 0, false);
+					firstSide0 = WallIntersector.GetOrCreateEndSegment(firstWall, 0, false);
 					firstCreated = true;
 				}
 				secondSide0 = WallIntersector.GetTopBottomSegment(secondWall, 0, true);
 				if (secondSide0 == null)
 				{
-					secondSide0 = WallIntersector.M(secondWall, 0, true);
+					secondSide0 = WallIntersector.GetOrCreateEndSegment(secondWall, 0, true);
 					secondCreated = true;
 				}
 				// The argument order passed to M decides which segment is given first. It differs
@@ -630,24 +630,24 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				if (firstCreated)
 				{
-					WallIntersector.L(firstSide0, firstWall, 0, true);
+					WallIntersector.InsertEndSegment(firstSide0, firstWall, 0, true);
 				}
 				if (secondCreated)
 				{
-					WallIntersector.L(secondSide0, secondWall, 0, false);
+					WallIntersector.InsertEndSegment(secondSide0, secondWall, 0, false);
 				}
 				firstCreated = false;
 				secondCreated = false;
 				firstSide2 = WallIntersector.GetTopBottomSegment(firstWall, 2, true);
 				if (firstSide2 == null)
 				{
-					firstSide2 = WallIntersector.M(firstWall, 2, true);
+					firstSide2 = WallIntersector.GetOrCreateEndSegment(firstWall, 2, true);
 					firstCreated = true;
 				}
 				secondSide2 = WallIntersector.GetTopBottomSegment(secondWall, 2, false);
 				if (secondSide2 == null)
 				{
-					secondSide2 = WallIntersector.M(secondWall, 2, false);
+					secondSide2 = WallIntersector.GetOrCreateEndSegment(secondWall, 2, false);
 					secondCreated = true;
 				}
 				intersection = Intersection2.IntersectionTwoLines(firstSide2, secondSide2);
@@ -657,11 +657,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				if (firstCreated)
 				{
-					WallIntersector.L(firstSide2, firstWall, 2, true);
+					WallIntersector.InsertEndSegment(firstSide2, firstWall, 2, true);
 				}
 				if (secondCreated)
 				{
-					WallIntersector.L(secondSide2, secondWall, 2, false);
+					WallIntersector.InsertEndSegment(secondSide2, secondWall, 2, false);
 				}
 				// Side 1 is the first wall's end face and side 3 is the second wall's beginning
 				// face; both are cleared after the join.
@@ -672,11 +672,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 				// End meets End: the shortcut matches end corners 1 and 2 of each wall, crosswise.
 				if ((firstWall.TopViewEdgesIntersected[2].NearEqual(secondWall.TopViewEdgesIntersected[1]) && firstWall.TopViewEdgesIntersected[3].NearEqual(secondWall.TopViewEdgesIntersected[2])) || (firstWall.TopViewEdgesIntersected[0].NearEqual(secondWall.TopViewEdgesIntersected[2]) && firstWall.TopViewEdgesIntersected[1].NearEqual(secondWall.TopViewEdgesIntersected[1])))
 				{
-					firstSide1 = WallIntersector.M(firstWall, 1, true);
-					secondSide0 = WallIntersector.M(secondWall, 0, false);
+					firstSide1 = WallIntersector.GetOrCreateEndSegment(firstWall, 1, true);
+					secondSide0 = WallIntersector.GetOrCreateEndSegment(secondWall, 0, false);
 					WallIntersector.UpdateLine(secondSide0, firstSide1, firstSide1.p1);
-					firstSide3 = WallIntersector.M(firstWall, 3, false);
-					secondSide2 = WallIntersector.M(secondWall, 2, true);
+					firstSide3 = WallIntersector.GetOrCreateEndSegment(firstWall, 3, false);
+					secondSide2 = WallIntersector.GetOrCreateEndSegment(secondWall, 2, true);
 					WallIntersector.UpdateLine(firstSide3, secondSide2, firstSide3.p2);
 					firstWall.WallSides[0].Segments.Clear();
 					secondWall.WallSides[1].Segments.Clear();
@@ -684,11 +684,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				if ((secondWall.TopViewEdgesIntersected[2].NearEqual(firstWall.TopViewEdgesIntersected[1]) && secondWall.TopViewEdgesIntersected[3].NearEqual(firstWall.TopViewEdgesIntersected[2])) || (secondWall.TopViewEdgesIntersected[0].NearEqual(firstWall.TopViewEdgesIntersected[2]) && secondWall.TopViewEdgesIntersected[1].NearEqual(firstWall.TopViewEdgesIntersected[1])))
 				{
-					firstSide0 = WallIntersector.M(firstWall, 0, false);
-					secondSide1 = WallIntersector.M(secondWall, 1, true);
+					firstSide0 = WallIntersector.GetOrCreateEndSegment(firstWall, 0, false);
+					secondSide1 = WallIntersector.GetOrCreateEndSegment(secondWall, 1, true);
 					WallIntersector.UpdateLine(firstSide0, secondSide1, secondSide1.p1);
-					firstSide2 = WallIntersector.M(firstWall, 2, true);
-					secondSide3 = WallIntersector.M(secondWall, 3, false);
+					firstSide2 = WallIntersector.GetOrCreateEndSegment(firstWall, 2, true);
+					secondSide3 = WallIntersector.GetOrCreateEndSegment(secondWall, 3, false);
 					WallIntersector.UpdateLine(secondSide3, firstSide2, secondSide3.p2);
 					firstWall.WallSides[1].Segments.Clear();
 					secondWall.WallSides[0].Segments.Clear();
@@ -699,13 +699,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 				firstSide0 = WallIntersector.GetTopBottomSegment(firstWall, 0, false);
 				if (firstSide0 == null)
 				{
-					firstSide0 = WallIntersector.M(firstWall, 0, false);
+					firstSide0 = WallIntersector.GetOrCreateEndSegment(firstWall, 0, false);
 					firstCreated = true;
 				}
 				secondSide2 = WallIntersector.GetTopBottomSegment(secondWall, 2, true);
 				if (secondSide2 == null)
 				{
-					secondSide2 = WallIntersector.M(secondWall, 2, true);
+					secondSide2 = WallIntersector.GetOrCreateEndSegment(secondWall, 2, true);
 					secondCreated = true;
 				}
 				intersection = Intersection2.IntersectionTwoLines(firstSide0, secondSide2);
@@ -715,24 +715,24 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				if (firstCreated)
 				{
-					WallIntersector.L(firstSide0, firstWall, 0, false);
+					WallIntersector.InsertEndSegment(firstSide0, firstWall, 0, false);
 				}
 				if (secondCreated)
 				{
-					WallIntersector.L(secondSide2, secondWall, 2, true);
+					WallIntersector.InsertEndSegment(secondSide2, secondWall, 2, true);
 				}
 				firstCreated = false;
 				secondCreated = false;
 				firstSide2 = WallIntersector.GetTopBottomSegment(firstWall, 2, true);
 				if (firstSide2 == null)
 				{
-					firstSide2 = WallIntersector.M(firstWall, 2, true);
+					firstSide2 = WallIntersector.GetOrCreateEndSegment(firstWall, 2, true);
 					firstCreated = true;
 				}
 				secondSide0 = WallIntersector.GetTopBottomSegment(secondWall, 0, false);
 				if (secondSide0 == null)
 				{
-					secondSide0 = WallIntersector.M(secondWall, 0, false);
+					secondSide0 = WallIntersector.GetOrCreateEndSegment(secondWall, 0, false);
 					secondCreated = true;
 				}
 				intersection = Intersection2.IntersectionTwoLines(firstSide2, secondSide0);
@@ -742,11 +742,11 @@ namespace Brivelin.CyAEC.Elements.Wall
 				}
 				if (firstCreated)
 				{
-					WallIntersector.L(firstSide2, firstWall, 2, true);
+					WallIntersector.InsertEndSegment(firstSide2, firstWall, 2, true);
 				}
 				if (secondCreated)
 				{
-					WallIntersector.L(secondSide0, secondWall, 0, false);
+					WallIntersector.InsertEndSegment(secondSide0, secondWall, 0, false);
 				}
 				// Both walls meet at their ends, so side 1 of each is cleared.
 				firstWall.WallSides[1].Segments.Clear();

@@ -22,13 +22,13 @@ namespace Brivelin.CyAEC.Elements.Wall
 		private static WallSegment CreateSegmentHead(WallSegment segment, BaseObjectCollList walls, bool startsAtEnd) { return FindNextWallSegment(segment, walls, startsAtEnd); }
 
 		/// <summary>First (or last) segment of a wall side; a new corner-to-corner one, not yet in the side, when it has none.</summary>
-		private static WallSegment M(BaseWall wall, int side, bool first)
+		private static WallSegment GetOrCreateEndSegment(BaseWall wall, int side, bool first)
 		{
 			return GetTopBottomSegment(wall, side, first) ?? new WallSegment(wall.WallSides[side], wall.TopViewEdgesIntersected[side], wall.TopViewEdgesIntersected[(side + 1) % 4]);
 		}
 
-		/// <summary>Puts a segment made by M into its wall side, first or last.</summary>
-		private static void L(WallSegment segment, BaseWall wall, int side, bool first)
+		/// <summary>Puts a segment made by GetOrCreateEndSegment into its wall side, first or last.</summary>
+		private static void InsertEndSegment(WallSegment segment, BaseWall wall, int side, bool first)
 		{
 			if (first)
 				wall.WallSides[side].Segments.Insert(0, segment);
