@@ -32,7 +32,6 @@ namespace Brivelin.CyAEC.Elements.Wall
 			return Intersection2.RelationTwoPolygons(wall.TopViewEdgesIntersected, other.TopViewEdgesIntersected) != Intersection2.PolyRelationType.None;
 		}
 
-		private static bool H(BaseWall wall, BaseWall other) { return ValidateWallIntersectionProps(wall, other); }
 		private static bool ValidateDividingBody(BaseWall wall, BaseWall other) { return ValidateWallIntersectionProps(wall, other); }
 
 		/// <summary>Room-dividing walls divide no faces of the walls they meet.</summary>

@@ -62,7 +62,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 					continue;
 				if (!other.IntersectWithInserted)
 					continue;
-				if (!H(wall,other))
+				if (!ValidateWallIntersectionProps(wall,other))
 					continue;
 				// Only walls under the same parent are fitted together.
 				if(other.Parent != wall.Parent)
