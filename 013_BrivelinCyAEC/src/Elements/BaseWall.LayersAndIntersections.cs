@@ -121,7 +121,7 @@ namespace Brivelin.CyAEC.Elements {
           // The cut-out below then uses the updated opening solids.
           if (opening.OpeningSolid != null) {
             Document.ViewManRemove(opening, false);
-            YL(opening);
+            SetOpeningLocation(opening);
             opening.ConstructSolidGeometry();
             Document.ViewManInsert(opening, false);
           }

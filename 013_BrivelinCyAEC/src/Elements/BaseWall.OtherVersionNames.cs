@@ -31,7 +31,6 @@ namespace Brivelin.CyAEC.Elements
                 opening.OnParentChanged();
         }
 
-        private void YL(BaseOpening opening) { SetOpeningLocation(opening); }
 
         /// <summary>
         /// Takes an opening out of the wall: it leaves the wall's openings, the wall's solids are
