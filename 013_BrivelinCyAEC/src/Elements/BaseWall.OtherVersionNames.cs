@@ -21,7 +21,6 @@ namespace Brivelin.CyAEC.Elements
         private void InsertAnchorPoints(ViewMan2D viewMan, Poly2List cutOuts) { WriteAnchorPoints(); }
         private Poly2 YL(int layerIndex, Vector2 start, Vector2 end, WallFaceLocation location) { return GetLayerContour(layerIndex, start, end, location); }
         private void YL() { WriteMeasureIntersectionLines(); }
-        private bool YL(WallSegment segment, Poly2List cutOuts) { return OverlapsAnyEdge(segment, cutOuts); }
         private void ApplyVisuMaterial(IMaterial visuMaterial, bool copyValues, int matID, Transform3D transform) { ReplaceMaterialVisual(visuMaterial, copyValues, matID, transform); }
 
         /// <summary>An opening takes its depth and height from the wall it sits in.</summary>

@@ -84,7 +84,7 @@ namespace Brivelin.CyAEC.Elements
 
 					//since sides may be functioning differently in case of using different default line styles, all shorter first lines will be rendered in "-both" mode
 					//to solve the problem
-					if (!YL(segment, cutOuts))
+					if (!OverlapsAnyEdge(segment, cutOuts))
 					{
 						if (!Util.NearZero(segment.p1.GetDistanceTo(segment.p2)))
 						{
