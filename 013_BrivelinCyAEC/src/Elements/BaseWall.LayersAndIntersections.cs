@@ -103,7 +103,7 @@ namespace Brivelin.CyAEC.Elements {
         }
 
         for (int i = 0; LayoutProps != null && i < LayoutProps.Layers.Count; ++i) {
-          Poly2 yl = YL(i, initialLeft, initialRight, layoutLocation);
+          Poly2 yl = GetLayerContour(i, initialLeft, initialRight, layoutLocation);
           if (yl != null) {
             new Poly3(yl);
             BuildSolid(yl, i);
