@@ -127,7 +127,7 @@ namespace Brivelin.CyAEC.Elements {
           }
         }
         CutOutOpenings();
-        YL();
+        WriteMeasureIntersectionLines();
       }
       /// <summary>
       /// Transforms the solid and adds it to the solids of the object

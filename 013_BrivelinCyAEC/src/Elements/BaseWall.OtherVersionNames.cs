@@ -19,7 +19,6 @@ namespace Brivelin.CyAEC.Elements
         private Poly2List BuildTopViewPolys() { return GetOpeningTopViewPolys(); }
         private void InsertWallOutline(ViewMan2D viewMan, Poly2List cutOuts) { DrawWallFaces(viewMan, cutOuts); }
         private void InsertAnchorPoints(ViewMan2D viewMan, Poly2List cutOuts) { WriteAnchorPoints(); }
-        private void YL() { WriteMeasureIntersectionLines(); }
         private void ApplyVisuMaterial(IMaterial visuMaterial, bool copyValues, int matID, Transform3D transform) { ReplaceMaterialVisual(visuMaterial, copyValues, matID, transform); }
 
         /// <summary>An opening takes its depth and height from the wall it sits in.</summary>
