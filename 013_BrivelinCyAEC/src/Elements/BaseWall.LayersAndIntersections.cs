@@ -417,7 +417,7 @@ namespace Brivelin.CyAEC.Elements {
         currentMatID = 3;
         // mat IDs
         for (int i = 0; i < matIDs.Count; ++i) {
-          WallSegment seg = YL((int)matIDs[i]);
+          WallSegment seg = FindSegmentByMaterial((int)matIDs[i]);
           if (seg == null)
             continue;
           // Compacts the IDs so they run without gaps from 3. For example IDs 3 and 5 become 3 and

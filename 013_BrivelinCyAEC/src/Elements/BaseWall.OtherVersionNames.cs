@@ -101,7 +101,7 @@ namespace Brivelin.CyAEC.Elements
         }
 
         /// <summary>The first face segment that uses the material.</summary>
-        private WallSegment YL(int matID)
+        private WallSegment FindSegmentByMaterial(int matID)
         {
             for (int i = 0; wallSides != null && !wallSides.IsEmpty && i < 4; i++)
                 foreach (WallSegment segment in wallSides[i].Segments)
