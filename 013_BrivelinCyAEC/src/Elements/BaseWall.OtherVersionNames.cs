@@ -9,8 +9,8 @@ using Brivelin.MeltaBex.Public;
 namespace Brivelin.CyAEC.Elements
 {
     /// <summary>
-    /// Members the parts of another version call under their own names (the obfuscated YL among
-    /// them), joined with this version's helpers that do the same work.
+    /// Members the parts of another version call under their own names, joined
+    /// with this version's helpers that do the same work.
     /// </summary>
     public partial class BaseWall
     {
