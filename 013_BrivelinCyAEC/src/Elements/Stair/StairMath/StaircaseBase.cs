@@ -2150,7 +2150,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					// Intersects each step line's start and end with the spline. When a vertical
 					// does not hit the current spline segment, the segment endpoint is used
 					// instead. Each point is tagged with its step.
-					Vector2 cutPoint = StairCurve.L(new Line2(segmentP1, segmentP2), cutStart, 1E-12);
+					Vector2 cutPoint = StairCurve.IntersectLine(new Line2(segmentP1, segmentP2), cutStart, 1E-12);
 					if (cutPoint != null)
 					{
 						cutPoint.Tag = stepLine.Step;
@@ -2185,7 +2185,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					}
 					segmentP1 = spline[segmentEnd - 1];
 					segmentP2 = spline[segmentEnd];
-					Vector2 cutPoint2 = StairCurve.L(new Line2(segmentP1, segmentP2), cutEnd, 1E-12);
+					Vector2 cutPoint2 = StairCurve.IntersectLine(new Line2(segmentP1, segmentP2), cutEnd, 1E-12);
 					if (cutPoint2 != null)
 					{
 						cutPoint2.Tag = stepLine.Step;
