@@ -34,7 +34,6 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal bool L(int iRows, double dHalb, ArcStairCurve pBo) { return SetBowCurve(iRows, dHalb, pBo); }
         internal bool L(double dRadius, ArcStairCurve pArc) { return snackelt(dRadius, pArc); }
         internal static double T(double dR, WalkingLineSegment SC1, WalkingLineSegment SC2) { return GetRadius(dR, dGetAngle(SC1, SC2)); }
-        internal static bool L(WalkingLineSegmentList MDLList) { return ckMDL(MDLList); }
         internal static Vector2 IntersectWithLine(Line2 line1, Line2 line2, double parallel) { return IntersectLine(line1, line2, parallel); }
     }
 }

@@ -1375,7 +1375,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					A.WalkingLineSegment segment = new A.WalkingLineSegment(vector2List[i - 1], vector2List[i]);
 					segments.Add(segment);
 				}
-				if (StairCurve.L(segments))
+				if (StairCurve.ckMDL(segments))
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10461)));
 				}
@@ -1459,7 +1459,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				{
 					return false;
 				}
-				if (StairCurve.L(segments))
+				if (StairCurve.ckMDL(segments))
 				{
 					return false;
 				}
