@@ -1499,7 +1499,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				if (curve.L(2 * segments.Count + 1))
 				{
 					int index = 0;
-					if (curve.L(mProps.AngleOnStarting, (A.ArcStairCurve)curveBaseEleCollection[0]))
+					if (curve.snackelt(mProps.AngleOnStarting, (A.ArcStairCurve)curveBaseEleCollection[0]))
 					{
 						index++;
 					}
