@@ -1538,7 +1538,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							index++;
 						}
 					}
-					if (curve.L(index, mProps.AngleOnEnd, curveBaseEleCollection[curveBaseEleCollection.Count - 1] as A.ArcStairCurve))
+					if (curve.SetBowCurve(index, mProps.AngleOnEnd, curveBaseEleCollection[curveBaseEleCollection.Count - 1] as A.ArcStairCurve))
 					{
 						index++;
 					}
