@@ -1491,7 +1491,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					A.WalkingLineSegment joint = null;
 					A.ArcStairCurve previous = curveBaseEleCollection[k - 1] as A.ArcStairCurve;
 					A.ArcStairCurve next = curveBaseEleCollection[k] as A.ArcStairCurve;
-					if (curve.P(previous, next, out joint))
+					if (curve.dAskLW(previous, next, out joint))
 					{
 						joints.Add(joint);
 					}
