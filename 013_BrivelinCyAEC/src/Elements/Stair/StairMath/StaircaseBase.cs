@@ -1474,7 +1474,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				curveBaseEleCollection.Add(element);
 				for (int j = 0; j < segments.Count - 1; j++)
 				{
-					if (!curve.L(segments[j], segments[j + 1], out element))
+					if (!curve.dAskL(segments[j], segments[j + 1], out element))
 					{
 						return false;
 					}
