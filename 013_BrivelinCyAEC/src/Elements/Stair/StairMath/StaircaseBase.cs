@@ -1480,7 +1480,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					}
 					curveBaseEleCollection.Add(element);
 				}
-				if (!curve.M(mProps.AngleOnEnd, segments[segments.Count - 1], out element))
+				if (!curve.dAskP(mProps.AngleOnEnd, segments[segments.Count - 1], out element))
 				{
 					return false;
 				}
