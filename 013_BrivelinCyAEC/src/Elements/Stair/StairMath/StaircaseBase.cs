@@ -1467,7 +1467,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				CurveBaseEleCollection curveBaseEleCollection = new CurveBaseEleCollection();
 				curve.Distance = distance;
 				curve.Width = width;
-				if (!curve.L(mProps.AngleOnStarting, segments[0], out element))
+				if (!curve.dAskE(mProps.AngleOnStarting, segments[0], out element))
 				{
 					return false;
 				}
