@@ -26,7 +26,6 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal bool L(int I, WalkingLineSegment SC1) { return dAskW(I, SC1); }
         internal bool L(int iRows, double dRadius, WalkingLineSegment dw1, WalkingLineSegment dw2) { return dAskBogenRadius(iRows, dRadius, dw1, dw2); }
         internal bool L(double dR, WalkingLineSegment dw1, WalkingLineSegment dw2) { return dAskWirkung(dR, dw1, dw2); }
-        internal bool M(int iRows, WalkingLineSegment dw1, WalkingLineSegment dw2) { return dAskLWrechts(iRows, dw1, dw2); }
         internal static double T(double dR, WalkingLineSegment SC1, WalkingLineSegment SC2) { return GetRadius(dR, dGetAngle(SC1, SC2)); }
         internal static Vector2 IntersectWithLine(Line2 line1, Line2 line2, double parallel) { return IntersectLine(line1, line2, parallel); }
     }

@@ -1511,7 +1511,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					{
 						if (joints[l].Active && joints[l + 1].Active)
 						{
-							if (curve.M(index, joints[l], joints[l + 1]))
+							if (curve.dAskLWrechts(index, joints[l], joints[l + 1]))
 							{
 								index++;
 							}
@@ -1528,7 +1528,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							{
 								second = new A.WalkingLineSegment(joints[l + 1]);
 							}
-							if (curve.dAskWirkung(first, second) && curve.M(index, first, second))
+							if (curve.dAskWirkung(first, second) && curve.dAskLWrechts(index, first, second))
 							{
 								index++;
 							}
