@@ -1387,7 +1387,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				}
 				for (int k = 0; k < segments.Count - 1; k++)
 				{
-					if (!stairCurve.L(radii[k], segments[k], segments[k + 1]))
+					if (!stairCurve.dAskWirkung(radii[k], segments[k], segments[k + 1]))
 					{
 						radii[k] = 0.0;
 					}
