@@ -1403,7 +1403,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					}
 					for (int l = 1; l < segments.Count; l++)
 					{
-						if (stairCurve.L(index, radii[l - 1], segments[l - 1], segments[l]))
+						if (stairCurve.dAskBogenRadius(index, radii[l - 1], segments[l - 1], segments[l]))
 						{
 							index++;
 						}
