@@ -23,7 +23,6 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal bool L(int iStep, double dStart, double dStop, ref Vector2 T) { return GetPointEqualInterval(iStep, dStart, dStop, ref T); }
         internal void L(double dStart, double dMove, double dOrientY, ref Vector2 dpos, ref Vector2 dorient, ref int iRows) { jaMoved(dStart, dMove, dOrientY, ref dpos, ref dorient, ref iRows); }
         internal void CalcPointsAt(double dStart, double dMove, double dOrientY, bool bTop, ref Vector2 dpos, ref Vector2 dorient, ref int iRows) { jaMoved(dStart, dMove, dOrientY, bTop, ref dpos, ref dorient, ref iRows); }
-        internal bool L(int I, WalkingLineSegment SC1) { return dAskW(I, SC1); }
         internal static double T(double dR, WalkingLineSegment SC1, WalkingLineSegment SC2) { return GetRadius(dR, dGetAngle(SC1, SC2)); }
         internal static Vector2 IntersectWithLine(Line2 line1, Line2 line2, double parallel) { return IntersectLine(line1, line2, parallel); }
     }

@@ -1332,7 +1332,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				int cntAdded = 0;
 				for (int j = 0; j < segments.Count; j++)
 				{
-					if (curve.L(j, segments[j]))
+					if (curve.dAskW(j, segments[j]))
 					{
 						cntAdded++;
 					}
@@ -1397,7 +1397,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				if (stairCurve.L(2 * segments.Count + 1))
 				{
 					int index = 0;
-					if (stairCurve.L(index, segments[0]))
+					if (stairCurve.dAskW(index, segments[0]))
 					{
 						index++;
 					}
@@ -1407,7 +1407,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						{
 							index++;
 						}
-						if (stairCurve.L(index, segments[l]))
+						if (stairCurve.dAskW(index, segments[l]))
 						{
 							index++;
 						}
@@ -1503,7 +1503,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					{
 						index++;
 					}
-					if (curve.L(index, joints[0]))
+					if (curve.dAskW(index, joints[0]))
 					{
 						index++;
 					}
@@ -1533,7 +1533,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 								index++;
 							}
 						}
-						if (curve.L(index, joints[l + 1]))
+						if (curve.dAskW(index, joints[l + 1]))
 						{
 							index++;
 						}
