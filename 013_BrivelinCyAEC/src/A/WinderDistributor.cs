@@ -212,7 +212,7 @@ namespace A
                     if (!stairStepsInner[first].mIsDiv)
                     {
                         startCenter = going * first;
-                        stairCurveCenter.L(startCenter, 0.0, 0.05, ref point, ref direction, ref hitIndex);
+                        stairCurveCenter.jaMoved(startCenter, 0.0, 0.05, ref point, ref direction, ref hitIndex);
                         if (hitIndex < 0)
                         {
                             return false;
@@ -228,7 +228,7 @@ namespace A
                     else
                     {
                         startCenter = going * first;
-                        stairCurveCenter.L(startCenter, 0.0, 0.05, ref point, ref direction, ref hitIndex);
+                        stairCurveCenter.jaMoved(startCenter, 0.0, 0.05, ref point, ref direction, ref hitIndex);
                         if (hitIndex < 0)
                         {
                             return false;
@@ -242,7 +242,7 @@ namespace A
                         startGoing = going;
                     }
                     targetCenter = going * (targetStep + ratioBefore);
-                    stairCurveCenter.L(targetCenter, 0.0, 0.05, ref point, ref direction, ref hitIndex);
+                    stairCurveCenter.jaMoved(targetCenter, 0.0, 0.05, ref point, ref direction, ref hitIndex);
                     if (hitIndex < 0)
                     {
                         return false;
@@ -361,7 +361,7 @@ namespace A
                     double endInner = 0.0;
                     // targetInner is recomputed here because the block before may have been
                     // skipped when targetStep equals first.
-                    stairCurveCenter.L(targetCenter, 0.0, 0.05, ref point, ref direction, ref hitIndex);
+                    stairCurveCenter.jaMoved(targetCenter, 0.0, 0.05, ref point, ref direction, ref hitIndex);
                     if (hitIndex < 0)
                     {
                         return false;
@@ -372,7 +372,7 @@ namespace A
                         return false;
                     }
                     double endCenter = going * (lastChanged + 1.0);
-                    stairCurveCenter.L(endCenter, 0.0, 0.05, ref point, ref direction, ref hitIndex);
+                    stairCurveCenter.jaMoved(endCenter, 0.0, 0.05, ref point, ref direction, ref hitIndex);
                     if (hitIndex < 0)
                     {
                         return false;
@@ -440,7 +440,7 @@ namespace A
                     // lastChanged+1. Each step going back is shorter by one more delta, so steps
                     // near the turn are the smallest.
                     position = going * (lastChanged + 1.0);
-                    stairCurveCenter.L(position, 0.0, 0.05, ref point, ref direction, ref hitIndex);
+                    stairCurveCenter.jaMoved(position, 0.0, 0.05, ref point, ref direction, ref hitIndex);
                     if (hitIndex < 0)
                     {
                         return false;

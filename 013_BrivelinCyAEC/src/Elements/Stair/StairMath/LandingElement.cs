@@ -56,7 +56,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
             // the end is moved forward by mOffsetEnd.
             double d = this.mParent.StartX - this.mOffsetStart;
             Line2 line2 = new Line2();
-            stair.CurveWalkingLine.L(d, 0, 0.05, ref line2.p1, ref line2.p2, ref nIndex);
+            stair.CurveWalkingLine.jaMoved(d, 0, 0.05, ref line2.p1, ref line2.p2, ref nIndex);
             if (nIndex < 0)
             {
                 return null;
@@ -90,10 +90,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
                 Line2 line2 = new Line2();
                 Line2 line2_2 = new Line2();
                 //Вычисляем лины разбивки
-                stair.CurveWalkingLine.L(d, 0, 0.05, ref line2.p1, ref line2.p2, ref nIndex);
+                stair.CurveWalkingLine.jaMoved(d, 0, 0.05, ref line2.p1, ref line2.p2, ref nIndex);
                 // The end uses mEndX, captured when the element is built, so later changes to the
                 // parent end do not move the landing.
-                stair.CurveWalkingLine.L(d2, 0, 0.05, ref line2_2.p1, ref line2_2.p2, ref nIndex2);
+                stair.CurveWalkingLine.jaMoved(d2, 0, 0.05, ref line2_2.p1, ref line2_2.p2, ref nIndex2);
 
                 //Вычисляем точки пересечения
                 if (nIndex < 0 || nIndex2 < 0) return null;
@@ -135,8 +135,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
                 Line2 line2 = new Line2();
                 Line2 line2_2 = new Line2();
                 //Вычисляем лины разбивки
-                mParentStair.CurveWalkingLine.L(d, 0, 0.05, ref line2.p1, ref line2.p2, ref nIndex);
-                mParentStair.CurveWalkingLine.L(d2, 0, 0.05, ref line2_2.p1, ref line2_2.p2, ref nIndex2);
+                mParentStair.CurveWalkingLine.jaMoved(d, 0, 0.05, ref line2.p1, ref line2.p2, ref nIndex);
+                mParentStair.CurveWalkingLine.jaMoved(d2, 0, 0.05, ref line2_2.p1, ref line2_2.p2, ref nIndex2);
 
                 //Вычисляем точки пересечения
                 if (nIndex < 0 || nIndex2 < 0) return false;
