@@ -165,7 +165,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
                 Vector2 vector = null;
                 // Points are collected until the curve reports none left for index i between start
                 // and end.
-                for (int i = 0; curve.L(i, start, end, ref vector); i++)
+                for (int i = 0; curve.GetPointEqualInterval(i, start, end, ref vector); i++)
                 {
                     int num = vector2s.Add(vector);
                 }

@@ -80,12 +80,12 @@ public class StairStepBase {
          int num;
          // The border curve supplies the points one by one and returns false after the last, so an
          // empty range adds no points.
-         for(int ii = 0; left.L(ii, dStartPosLeft, dEndDistanceLeft, ref pt); ii++) {
+         for(int ii = 0; left.GetPointEqualInterval(ii, dStartPosLeft, dEndDistanceLeft, ref pt); ii++) {
             polyleft.Points.Add(pt);
          }
          #endregion
          polyright = new Poly2();
-         for(int ii = 0; right.L(ii, dStartPosRight, dEndDistanceRight, ref pt); ii++) {
+         for(int ii = 0; right.GetPointEqualInterval(ii, dStartPosRight, dEndDistanceRight, ref pt); ii++) {
              int ir = polyright.Points.Add(pt);
          }
 
