@@ -217,7 +217,7 @@ namespace A
                         {
                             return false;
                         }
-                        hitIndex = stairCurveInner.L(point, direction, ref startInner, ref hit, 1E-08);
+                        hitIndex = stairCurveInner.GetEleBeiPos(point, direction, ref startInner, ref hit, 1E-08);
                         if (hitIndex < 0)
                         {
                             return false;
@@ -233,7 +233,7 @@ namespace A
                         {
                             return false;
                         }
-                        hitIndex = stairCurveInner.L(point, direction, ref startInner, ref hit, 1E-08);
+                        hitIndex = stairCurveInner.GetEleBeiPos(point, direction, ref startInner, ref hit, 1E-08);
                         if (hitIndex < 0)
                         {
                             return false;
@@ -247,7 +247,7 @@ namespace A
                     {
                         return false;
                     }
-                    hitIndex = stairCurveInner.L(point, direction, ref targetInner, ref hit, 1E-08);
+                    hitIndex = stairCurveInner.GetEleBeiPos(point, direction, ref targetInner, ref hit, 1E-08);
                     if (hitIndex < 0)
                     {
                         return false;
@@ -366,7 +366,7 @@ namespace A
                     {
                         return false;
                     }
-                    hitIndex = stairCurveInner.L(point, direction, ref targetInner, ref hit, 1E-08);
+                    hitIndex = stairCurveInner.GetEleBeiPos(point, direction, ref targetInner, ref hit, 1E-08);
                     if (hitIndex < 0)
                     {
                         return false;
@@ -377,7 +377,7 @@ namespace A
                     {
                         return false;
                     }
-                    hitIndex = stairCurveInner.L(point, direction, ref endInner, ref hit, 1E-08);
+                    hitIndex = stairCurveInner.GetEleBeiPos(point, direction, ref endInner, ref hit, 1E-08);
                     if (hitIndex < 0)
                     {
                         return false;
@@ -445,7 +445,7 @@ namespace A
                     {
                         return false;
                     }
-                    hitIndex = stairCurveInner.L(point, direction, ref position, ref hit, 1E-08);
+                    hitIndex = stairCurveInner.GetEleBeiPos(point, direction, ref position, ref hit, 1E-08);
                     if (hitIndex < 0)
                     {
                         return false;
@@ -739,7 +739,7 @@ namespace A
         {
             try
             {
-                int index = curve.L(from, to, ref distance, ref point, tolerance);
+                int index = curve.GetEleBeiPos(from, to, ref distance, ref point, tolerance);
                 if (index >= 0)
                 {
                     double snapDistance = 0.0;
@@ -946,7 +946,7 @@ namespace A
                     {
                         return false;
                     }
-                    if (this.RightCurve.L(centerPoint, innerPoint, ref distance, ref rightPoint, 1E-08) < 0)
+                    if (this.RightCurve.GetEleBeiPos(centerPoint, innerPoint, ref distance, ref rightPoint, 1E-08) < 0)
                     {
                         return false;
                     }

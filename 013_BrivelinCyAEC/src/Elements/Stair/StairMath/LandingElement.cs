@@ -63,7 +63,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
             }
             Vector2 pt1 = new Vector2();
             double num = 0;
-            if (stair.CurveBorderLeft.L(line2.p1, line2.p2, ref num, ref pt1, 1E-08) < 0)
+            if (stair.CurveBorderLeft.GetEleBeiPos(line2.p1, line2.p2, ref num, ref pt1, 1E-08) < 0)
             {
                 return null;
             }
@@ -104,10 +104,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
                 double d21 = 0, d22 = 0;
                 // Each border must be crossed by both cut lines; one failed intersection gives no
                 // polygon. pt1 is reused only as scratch.
-                if (stair.CurveBorderLeft.L(line2.p1, line2.p2, ref d11, ref pt1, 1E-08) < 0) return null;
-                if (stair.CurveBorderLeft.L(line2_2.p1, line2_2.p2, ref d12, ref pt1, 1E-08) < 0) return null;
-                if (stair.CurveBorderRight.L(line2.p1, line2.p2, ref d21, ref pt1, 1E-08) < 0) return null;
-                if (stair.CurveBorderRight.L(line2_2.p1, line2_2.p2, ref d22, ref pt1, 1E-08) < 0) return null;
+                if (stair.CurveBorderLeft.GetEleBeiPos(line2.p1, line2.p2, ref d11, ref pt1, 1E-08) < 0) return null;
+                if (stair.CurveBorderLeft.GetEleBeiPos(line2_2.p1, line2_2.p2, ref d12, ref pt1, 1E-08) < 0) return null;
+                if (stair.CurveBorderRight.GetEleBeiPos(line2.p1, line2.p2, ref d21, ref pt1, 1E-08) < 0) return null;
+                if (stair.CurveBorderRight.GetEleBeiPos(line2_2.p1, line2_2.p2, ref d22, ref pt1, 1E-08) < 0) return null;
 
                 return StairStepBase.GetPoly2(0, d11, d12, stair.CurveBorderLeft, d21, d22, stair.CurveBorderRight);
             }
@@ -142,10 +142,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
                 if (nIndex < 0 || nIndex2 < 0) return false;
 
                 Vector2 point2P = new Vector2();
-                if (leftCurve.L(line2.p1, line2.p2, ref leftStart, ref point2P, 1E-08) < 0) return false;
-                if (leftCurve.L(line2_2.p1, line2_2.p2, ref leftEnd, ref point2P, 1E-08) < 0) return false;
-                if (rightCurve.L(line2.p1, line2.p2, ref rightStart, ref point2P, 1E-08) < 0) return false;
-                if (rightCurve.L(line2_2.p1, line2_2.p2, ref rightEnd, ref point2P, 1E-08) < 0) return false;
+                if (leftCurve.GetEleBeiPos(line2.p1, line2.p2, ref leftStart, ref point2P, 1E-08) < 0) return false;
+                if (leftCurve.GetEleBeiPos(line2_2.p1, line2_2.p2, ref leftEnd, ref point2P, 1E-08) < 0) return false;
+                if (rightCurve.GetEleBeiPos(line2.p1, line2.p2, ref rightStart, ref point2P, 1E-08) < 0) return false;
+                if (rightCurve.GetEleBeiPos(line2_2.p1, line2_2.p2, ref rightEnd, ref point2P, 1E-08) < 0) return false;
                 return true;
             }
             catch (Exception ex)
