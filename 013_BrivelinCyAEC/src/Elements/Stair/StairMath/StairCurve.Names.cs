@@ -16,7 +16,6 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal bool L(int iRows, ref double pts) { return GetStartxNumber(iRows, ref pts); }
         internal int L(double dDistance, ref Vector2 pts) { return GetPointsXY(dDistance, ref pts); }
         internal int GetPoint(double dDistance, ref Vector2 pts) { return GetPointsXY(dDistance, ref pts); }
-        internal bool L(ref Vector2 pts) { return GetPointsXY(ref pts); }
         internal int IntersectLine(Vector2 p1, Vector2 p2, ref double dDist, ref Vector2 px, double dDistTol) { return GetEleBeiPos(p1, p2, ref dDist, ref px, dDistTol); }
         internal int PointXOnLine(Vector2 p1, Vector2 p2, ref double dDist, ref Vector2 px, double dDistTol) { return GetEleBeiPos(p1, p2, ref dDist, ref px, dDistTol); }
         internal void CalcPointsAt(double dStart, double dMove, double dOrientY, bool bTop, ref Vector2 dpos, ref Vector2 dorient, ref int iRows) { jaMoved(dStart, dMove, dOrientY, bTop, ref dpos, ref dorient, ref iRows); }

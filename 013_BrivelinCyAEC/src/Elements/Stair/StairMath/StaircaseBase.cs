@@ -1355,7 +1355,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				StairCurve stairCurve = new StairCurve();
 				Vector2 pt = new Vector2();
 				Poly3 poly = new Poly3();
-				while (StairsBorder.L(ref pt))
+				while (StairsBorder.GetPointsXY(ref pt))
 				{
 					poly.Points.Add(new Vector3(pt.x, pt.y, 0.0));
 				}
@@ -1435,7 +1435,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				curve = new StairCurve();
 				Vector2 pt = new Vector2();
 				Poly3 poly = new Poly3();
-				while (baseCurve.L(ref pt))
+				while (baseCurve.GetPointsXY(ref pt))
 				{
 					poly.Points.Add(new Vector3(pt.x, pt.y, 0.0));
 				}
