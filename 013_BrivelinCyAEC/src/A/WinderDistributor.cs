@@ -746,7 +746,7 @@ namespace A
                     Brivelin.CyMath.Vector2 snapPoint = new Brivelin.CyMath.Vector2();
                     if (curve.L(index, ref snapDistance))
                     {
-                        if (curve.L(snapDistance, ref snapPoint) >= 0)
+                        if (curve.GetPointsXY(snapDistance, ref snapPoint) >= 0)
                         {
                             if (snapPoint.GetDistanceTo(point) < tolerance)
                             {
@@ -757,7 +757,7 @@ namespace A
                             else
                             {
                                 snapDistance += curve.dGetElemDistance(index);
-                                if (curve.L(snapDistance, ref snapPoint) >= 0)
+                                if (curve.GetPointsXY(snapDistance, ref snapPoint) >= 0)
                                 {
                                     if (snapPoint.GetDistanceTo(point) < tolerance)
                                     {
@@ -813,11 +813,11 @@ namespace A
                 {
                     centerStep = this.CenterCurve.GetStep(i);
                     innerStep = this.LeftCurve.GetStep(i);
-                    if (this.CenterCurve.L(centerStep.mDistance, ref centerPoint) < 0)
+                    if (this.CenterCurve.GetPointsXY(centerStep.mDistance, ref centerPoint) < 0)
                     {
                         return false;
                     }
-                    if (this.LeftCurve.L(innerStep.mDistance, ref innerPoint) < 0)
+                    if (this.LeftCurve.GetPointsXY(innerStep.mDistance, ref innerPoint) < 0)
                     {
                         return false;
                     }
@@ -877,7 +877,7 @@ namespace A
                         if (previousLeftStep.mDistance > leftDistance)
                         {
                             double shiftedLeft = previousLeftStep.mDistance + 0.005;
-                            if (left.L(shiftedLeft, ref centerPoint) >= 0)
+                            if (left.GetPointsXY(shiftedLeft, ref centerPoint) >= 0)
                             {
                                 leftDistance = shiftedLeft;
                                 leftPoint.CopyValuesFrom(centerPoint);
@@ -886,7 +886,7 @@ namespace A
                         else if (previousRightStep.mDistance > rightDistance)
                         {
                             double shiftedRight = previousRightStep.mDistance + 0.005;
-                            if (right.L(shiftedRight, ref innerPoint) >= 0)
+                            if (right.GetPointsXY(shiftedRight, ref innerPoint) >= 0)
                             {
                                 rightDistance = shiftedRight;
                                 rightPoint.CopyValuesFrom(innerPoint);
@@ -938,11 +938,11 @@ namespace A
                     centerStep = this.CenterCurve.GetStep(i);
                     innerStep = this.LeftCurve.GetStep(i);
                     rightStep = this.RightCurve.GetStep(i);
-                    if (this.CenterCurve.L(centerStep.mDistance, ref centerPoint) < 0)
+                    if (this.CenterCurve.GetPointsXY(centerStep.mDistance, ref centerPoint) < 0)
                     {
                         return false;
                     }
-                    if (this.LeftCurve.L(innerStep.mDistance, ref innerPoint) < 0)
+                    if (this.LeftCurve.GetPointsXY(innerStep.mDistance, ref innerPoint) < 0)
                     {
                         return false;
                     }
