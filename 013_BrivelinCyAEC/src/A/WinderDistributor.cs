@@ -744,7 +744,7 @@ namespace A
                 {
                     double snapDistance = 0.0;
                     Brivelin.CyMath.Vector2 snapPoint = new Brivelin.CyMath.Vector2();
-                    if (curve.L(index, ref snapDistance))
+                    if (curve.GetStartxNumber(index, ref snapDistance))
                     {
                         if (curve.GetPointsXY(snapDistance, ref snapPoint) >= 0)
                         {

@@ -371,7 +371,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					{
 						continue;
 					}
-					if (!walkingLine.L(i, ref startPos))
+					if (!walkingLine.GetStartxNumber(i, ref startPos))
 					{
 						continue;
 					}
@@ -387,13 +387,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							double middleLength = walkingLine.dGetElemDistance(i + 1);
 							if (walkingLine.M(i, i + 2))
 							{
-								walkingLine.L(i, ref endPos);
+								walkingLine.GetStartxNumber(i, ref endPos);
 								endPos += walkingLine.dGetElemDistance(i);
 								step = 1;
 							}
 							else if (middleLength < maxLength)
 							{
-								walkingLine.L(i + 2, ref endPos);
+								walkingLine.GetStartxNumber(i + 2, ref endPos);
 								endPos += walkingLine.dGetElemDistance(i + 2);
 								step = 2;
 								// Joining continues as long as the element two ahead still
@@ -402,7 +402,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							}
 							else
 							{
-								walkingLine.L(i, ref endPos);
+								walkingLine.GetStartxNumber(i, ref endPos);
 								endPos += walkingLine.dGetElemDistance(i);
 								step = 1;
 							}
@@ -412,13 +412,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						{
 							if (walkingLine.M(i, i + 1))
 							{
-								walkingLine.L(i, ref endPos);
+								walkingLine.GetStartxNumber(i, ref endPos);
 								endPos += walkingLine.dGetElemDistance(i);
 								step = 0;
 							}
 							else
 							{
-								walkingLine.L(i + 1, ref endPos);
+								walkingLine.GetStartxNumber(i + 1, ref endPos);
 								endPos += walkingLine.dGetElemDistance(i + 1);
 								step = 1;
 								repeat = walkingLine.P(i + step) && !walkingLine.M(i, i + step);
@@ -427,7 +427,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						}
 						else
 						{
-							walkingLine.L(i, ref endPos);
+							walkingLine.GetStartxNumber(i, ref endPos);
 							endPos += walkingLine.dGetElemDistance(i);
 						}
 						// cntGroups advances only when the group was accepted, so rejected groups
