@@ -1327,7 +1327,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				A.WalkingLineSegment segment = new A.WalkingLineSegment(vector2List[i - 1], vector2List[i]);
 				segments.Add(segment);
 			}
-			if (curve.L(segments.Count))
+			if (curve.SetNullSurfaces(segments.Count))
 			{
 				int cntAdded = 0;
 				for (int j = 0; j < segments.Count; j++)
@@ -1394,7 +1394,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				}
 				// Room for one straight element per segment plus one corner element between each
 				// pair of segments.
-				if (stairCurve.L(2 * segments.Count + 1))
+				if (stairCurve.SetNullSurfaces(2 * segments.Count + 1))
 				{
 					int index = 0;
 					if (stairCurve.dAskW(index, segments[0]))
@@ -1496,7 +1496,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						joints.Add(joint);
 					}
 				}
-				if (curve.L(2 * segments.Count + 1))
+				if (curve.SetNullSurfaces(2 * segments.Count + 1))
 				{
 					int index = 0;
 					if (curve.snackelt(mProps.AngleOnStarting, (A.ArcStairCurve)curveBaseEleCollection[0]))
