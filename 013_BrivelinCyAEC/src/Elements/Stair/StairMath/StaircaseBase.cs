@@ -385,7 +385,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							// With Going 0.26 this is min(0.325, 0.5) = 0.325 m.
 							double maxLength = Util.Min(1.25 * mProps.Going, mMaxShortGoing);
 							double middleLength = walkingLine.dGetElemDistance(i + 1);
-							if (walkingLine.M(i, i + 2))
+							if (walkingLine.dElemState(i, i + 2))
 							{
 								walkingLine.GetStartxNumber(i, ref endPos);
 								endPos += walkingLine.dGetElemDistance(i);
@@ -398,7 +398,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 								step = 2;
 								// Joining continues as long as the element two ahead still
 								// qualifies and does not match the current one.
-								repeat = walkingLine.P(i + step) && !walkingLine.M(i, i + step);
+								repeat = walkingLine.P(i + step) && !walkingLine.dElemState(i, i + step);
 							}
 							else
 							{
@@ -410,7 +410,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						}
 						else if (walkingLine.P(i + 1))
 						{
-							if (walkingLine.M(i, i + 1))
+							if (walkingLine.dElemState(i, i + 1))
 							{
 								walkingLine.GetStartxNumber(i, ref endPos);
 								endPos += walkingLine.dGetElemDistance(i);
@@ -421,7 +421,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 								walkingLine.GetStartxNumber(i + 1, ref endPos);
 								endPos += walkingLine.dGetElemDistance(i + 1);
 								step = 1;
-								repeat = walkingLine.P(i + step) && !walkingLine.M(i, i + step);
+								repeat = walkingLine.P(i + step) && !walkingLine.dElemState(i, i + step);
 							}
 							i += step;
 						}
