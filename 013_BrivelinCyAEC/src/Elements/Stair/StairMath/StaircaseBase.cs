@@ -380,7 +380,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					while (repeat)
 					{
 						repeat = false;
-						if (walkingLine.T(i + 1) && walkingLine.P(i + 2))
+						if (walkingLine.IsLine(i + 1) && walkingLine.P(i + 2))
 						{
 							// With Going 0.26 this is min(0.325, 0.5) = 0.325 m.
 							double maxLength = Util.Min(1.25 * mProps.Going, mMaxShortGoing);
