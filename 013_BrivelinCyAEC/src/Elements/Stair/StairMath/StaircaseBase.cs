@@ -367,7 +367,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				// finished group is registered once, when repeat becomes false.
 				for (; i < walkingLine.Elements.Count; i++)
 				{
-					if (!walkingLine.P(i))
+					if (!walkingLine.IsArc(i))
 					{
 						continue;
 					}
@@ -380,7 +380,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					while (repeat)
 					{
 						repeat = false;
-						if (walkingLine.IsLine(i + 1) && walkingLine.P(i + 2))
+						if (walkingLine.IsLine(i + 1) && walkingLine.IsArc(i + 2))
 						{
 							// With Going 0.26 this is min(0.325, 0.5) = 0.325 m.
 							double maxLength = Util.Min(1.25 * mProps.Going, mMaxShortGoing);
@@ -398,7 +398,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 								step = 2;
 								// Joining continues as long as the element two ahead still
 								// qualifies and does not match the current one.
-								repeat = walkingLine.P(i + step) && !walkingLine.dElemState(i, i + step);
+								repeat = walkingLine.IsArc(i + step) && !walkingLine.dElemState(i, i + step);
 							}
 							else
 							{
@@ -408,7 +408,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							}
 							i += step;
 						}
-						else if (walkingLine.P(i + 1))
+						else if (walkingLine.IsArc(i + 1))
 						{
 							if (walkingLine.dElemState(i, i + 1))
 							{
@@ -421,7 +421,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 								walkingLine.GetStartxNumber(i + 1, ref endPos);
 								endPos += walkingLine.dGetElemDistance(i + 1);
 								step = 1;
-								repeat = walkingLine.P(i + step) && !walkingLine.dElemState(i, i + step);
+								repeat = walkingLine.IsArc(i + step) && !walkingLine.dElemState(i, i + step);
 							}
 							i += step;
 						}
