@@ -710,15 +710,15 @@ namespace A
             try
             {
                 double going = this.Staircase.mProps.Going;
-                if (!this.CenterCurve.H(this.CenterCurve.CntSteps, going, 0.0))
+                if (!this.CenterCurve.dAskAnzahlung(this.CenterCurve.CntSteps, going, 0.0))
                 {
                     return false;
                 }
-                if (!this.LeftCurve.H(this.LeftCurve.CntSteps, going, 0.0))
+                if (!this.LeftCurve.dAskAnzahlung(this.LeftCurve.CntSteps, going, 0.0))
                 {
                     return false;
                 }
-                if (!this.RightCurve.H(this.RightCurve.CntSteps, going, 0.0))
+                if (!this.RightCurve.dAskAnzahlung(this.RightCurve.CntSteps, going, 0.0))
                 {
                     return false;
                 }
@@ -798,11 +798,11 @@ namespace A
                 Brivelin.CyMath.Vector2 leftPoint = new Brivelin.CyMath.Vector2();
                 Brivelin.CyMath.Vector2 rightPoint = new Brivelin.CyMath.Vector2();
                 Brivelin.CyAEC.Elements.Stair.BaseStairProperties mProps = this.Staircase.mProps;
-                if (!left.H(mProps.StairSteps - 1, mProps.Going, mProps.StepHeight))
+                if (!left.dAskAnzahlung(mProps.StairSteps - 1, mProps.Going, mProps.StepHeight))
                 {
                     throw new BaseArgumentException(Brivelin.CyAEC.ResourceHelper.GetString(PP.L(10504)));
                 }
-                if (!right.H(mProps.StairSteps - 1, mProps.Going, mProps.StepHeight))
+                if (!right.dAskAnzahlung(mProps.StairSteps - 1, mProps.Going, mProps.StepHeight))
                 {
                     throw new BaseArgumentException(Brivelin.CyAEC.ResourceHelper.GetString(PP.L(10504)));
                 }

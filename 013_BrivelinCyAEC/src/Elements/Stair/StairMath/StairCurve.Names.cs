@@ -8,7 +8,6 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
     /// readable member of the same signature and job.
     /// </summary>
     public partial class StairCurve {
-        internal bool H(int iRows, double dLange, double dBreite) { return dAskAnzahlung(iRows, dLange, dBreite); }
         internal int GetPoint(double dDistance, ref Vector2 pts) { return GetPointsXY(dDistance, ref pts); }
         internal int IntersectLine(Vector2 p1, Vector2 p2, ref double dDist, ref Vector2 px, double dDistTol) { return GetEleBeiPos(p1, p2, ref dDist, ref px, dDistTol); }
         internal int PointXOnLine(Vector2 p1, Vector2 p2, ref double dDist, ref Vector2 px, double dDistTol) { return GetEleBeiPos(p1, p2, ref dDist, ref px, dDistTol); }

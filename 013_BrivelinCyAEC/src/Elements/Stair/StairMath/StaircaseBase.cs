@@ -344,15 +344,15 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				// Capacity of one group per input point plus one, which is the most groups the
 				// loop below can register.
 				mWinderDistributor.Reset(mProps.InputPolygon.Points.Count + 1);
-				if (!walkingLine.H(mProps.StairSteps - 1, mProps.Going, mProps.StepHeight))
+				if (!walkingLine.dAskAnzahlung(mProps.StairSteps - 1, mProps.Going, mProps.StepHeight))
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10504)));
 				}
-				if (!walkingLineLeft.H(mProps.StairSteps - 1, mProps.Going, mProps.StepHeight))
+				if (!walkingLineLeft.dAskAnzahlung(mProps.StairSteps - 1, mProps.Going, mProps.StepHeight))
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10504)));
 				}
-				if (!walkingLineRight.H(mProps.StairSteps - 1, mProps.Going, mProps.StepHeight))
+				if (!walkingLineRight.dAskAnzahlung(mProps.StairSteps - 1, mProps.Going, mProps.StepHeight))
 				{
 					throw new BaseArgumentException(ResourceHelper.GetString(A.PP.L(10504)));
 				}
