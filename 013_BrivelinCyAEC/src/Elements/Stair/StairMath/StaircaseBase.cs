@@ -1383,7 +1383,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				double[] radii = new double[segments.Count];
 				for (int j = 0; j < segments.Count - 1; j++)
 				{
-					radii[j] = StairCurve.T(Radius, segments[j], segments[j + 1]);
+					radii[j] = StairCurve.GetRadius(Radius, segments[j], segments[j + 1]);
 				}
 				for (int k = 0; k < segments.Count - 1; k++)
 				{
