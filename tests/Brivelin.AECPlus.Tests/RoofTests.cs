@@ -17,7 +17,7 @@ using Xunit;
 
 namespace Brivelin.AECPlus.Tests
 {
-    /// <summary>Issue 13's roof jobs: a roof shape on a ground plan, rafters laid on one of its surfaces.</summary>
+    /// <summary>The roof jobs: a roof shape on a ground plan, rafters laid on one of its surfaces.</summary>
     [Collection("aec")]
     public class RoofTests
     {
