@@ -145,7 +145,7 @@ try
 {
 props.CalcType = calcType;
 props.CalcWithMultiTemp = calcWithMultiTemp;
-if (!L(props))
+if (!ChooseTemplateFile(props))
 {
 return false;
 }
@@ -158,7 +158,7 @@ return false;
 finally
 {props.CalcWithMultiTemp = previousCalcWithMultiTemp;props.CalcType = previousCalcType;}
 
-}public static bool L(PsiDetailProperties props){try{
+}public static bool ChooseTemplateFile(PsiDetailProperties props){try{
 CyOpenFileDialog openFileDialog = new CyOpenFileDialog(CyFileType.ReportTemplate);
 openFileDialog.InitialFile = GetFilenameToPrintForPage3(props);
 if (openFileDialog.ShowDialog() == DialogResult.OK)
@@ -193,7 +193,7 @@ return false;
 /// Asks for the printout options, writes them back to the detail, then prints with the template for
 /// the current calculation type.
 /// </summary>
-public void L()
+public void PrintWithOptions()
 {
 try
 {
@@ -313,7 +313,7 @@ return templateFilename;
 /// Opens the report designer with the current items. The listed objects cannot be edited in the
 /// designer.
 /// </summary>
-public void M()
+public void DesignTemplate()
 {
 string readOnlyObjectNames = TF.L(31312);
 readOnlyObjectNames += TF.L(31319);
@@ -333,7 +333,7 @@ gf.LicensingInfo = TF.L(31189);
 gf.DesignerWorkspace.ReadOnlyObjects.Add(readOnlyObjectNames);
 gf.Design(TF.L(9705), LlProject.List, templateFilename, false);
 }
-public static void aow(PsiDetailProperties props)
+public static void ChooseTemplates(PsiDetailProperties props)
 {
 PsiPrintoutChoseTemplate chooseTemplateDialog = new PsiPrintoutChoseTemplate(props);
 if (chooseTemplateDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK)
@@ -350,17 +350,17 @@ props.PrintTemplateFilenamefRSI = chooseTemplateDialog.PsiDetailProps.PrintTempl
 private List<PsiThermItem> CreatePrintItems()
 {
 PsiDetailElement detail = PsiDetailElement.Find(MainControl.TheViewRef.ViewMap.ViewFoil.BaseObjectList);
-List<PsiThermItem> items = L(new List<DetailElementView>() { new DetailElementView(detail, MainControl.TheViewRef) }, detail.PsiProps
+List<PsiThermItem> items = CreatePrintItemsForEntries(new List<DetailElementView>() { new DetailElementView(detail, MainControl.TheViewRef) }, detail.PsiProps
             );
 return items;
 
-}internal static List<PsiThermItem>L(PsiDetailElement detail){try{
+}internal static List<PsiThermItem>CreatePrintItemsForDetail(PsiDetailElement detail){try{
 BView2D view = detail.Foil as BView2D;
 if (view==null)
 {
 return new List<PsiThermItem>();
 }
-List<PsiThermItem> items = PsiExportController.L(new List<DetailElementView>() { new DetailElementView(detail, view.View) }, detail.PsiProps
+List<PsiThermItem> items = PsiExportController.CreatePrintItemsForEntries(new List<DetailElementView>() { new DetailElementView(detail, view.View) }, detail.PsiProps
             );
 return items;
 }
@@ -373,16 +373,16 @@ return new List<PsiThermItem>();
 /// Pictures are rendered from each entry's own settings, while printProps is shared by all items. A
 /// single exception discards every item, not just the failing one.
 /// </summary>
-public static List<PsiThermItem>L(List<DetailElementView>entries,PsiDetailProperties printProps){List<PsiThermItem>items=new List<PsiThermItem>();try{
+public static List<PsiThermItem>CreatePrintItemsForEntries(List<DetailElementView>entries,PsiDetailProperties printProps){List<PsiThermItem>items=new List<PsiThermItem>();try{
 foreach (DetailElementView entry in entries)
 {
 PsiDetailProperties entryProps = entry.Element.PsiProps;
 PsiThermItem item = new PsiThermItem(entry.Element, printProps, entry.View);
-item.PictureBoundary = PsiExportController.L(entryProps.PictureBoundary, entry.View);
-item.PictureGradient = PsiExportController.L(entryProps.PictureGradient, entry.View);
-item.PictureHatched = PsiExportController.L(entryProps.PictureHatched, entry.View);
-item.PictureIsotherm = PsiExportController.L(entryProps.PictureIsotherm, entry.View);
-item.PictureHeatFlow = PsiExportController.L(entryProps.PictureHeatFlow, entry.View);
+item.PictureBoundary = PsiExportController.CreatePictureFromSettings(entryProps.PictureBoundary, entry.View);
+item.PictureGradient = PsiExportController.CreatePictureFromSettings(entryProps.PictureGradient, entry.View);
+item.PictureHatched = PsiExportController.CreatePictureFromSettings(entryProps.PictureHatched, entry.View);
+item.PictureIsotherm = PsiExportController.CreatePictureFromSettings(entryProps.PictureIsotherm, entry.View);
+item.PictureHeatFlow = PsiExportController.CreatePictureFromSettings(entryProps.PictureHeatFlow, entry.View);
 items.Add(item);
 }
 return items;
@@ -406,7 +406,7 @@ objects.AddRange(pair.Value);
 return objects;
 
 }
-public System.Drawing.Bitmap L(string name)
+public System.Drawing.Bitmap CreateThumbnail(string name)
 {
 System.Drawing.Bitmap bitmap = null;
 try
@@ -437,7 +437,7 @@ Logging.Log(null, ex.StackTrace, LoggingType.Error);
 return new System.Drawing.Bitmap(typeof(PsiTherm), TF.L(29628));
 }
 }
-public static System.Drawing.Bitmap L(PrintoutPicture bitmapType,IView view){System.Drawing.Bitmap bitmap=null;try{
+public static System.Drawing.Bitmap CreatePicture(PrintoutPicture bitmapType,IView view){System.Drawing.Bitmap bitmap=null;try{
 ViewMap2D viewMap = (view.ViewMap as ViewMap2D);
 ViewMan2D viewMan = (view.ViewMap.ViewMan as ViewMan2D);
 // Returns null when there is no detail. Every other failure returns the fallback picture.
@@ -450,12 +450,12 @@ return null;
 // what the user had.
 PsiDetailProperties savedProps = (detail.PsiProps.Clone() as PsiDetailProperties);
 PsiPrintBoxElement printBox = PsiPrintBoxElement.Find(detail.Foil);
-BBox3 bounds = PsiExportController.L(viewMan, detail, savedProps, printBox
+BBox3 bounds = PsiExportController.GetPictureBounds(viewMan, detail, savedProps, printBox
             );
 
 int pixelWidth, pixelHeight;
 RenderSqueezer renderer;
-PsiExportController.L(viewMap, viewMan, detail, printBox, bounds, out pixelWidth, out pixelHeight,
+PsiExportController.CreateRenderer(viewMap, viewMan, detail, printBox, bounds, out pixelWidth, out pixelHeight,
             out renderer
 );
 
@@ -647,7 +647,7 @@ return new System.Drawing.Bitmap(typeof(PsiTherm), TF.L(29628));
 /// Like the picture-type overload, but visibility and display mode come from the given picture
 /// settings.
 /// </summary>
-public static System.Drawing.Bitmap L(PictureSettingProperties pictureSettings,IView view){PrintoutPicture bitmapType=(PrintoutPicture)pictureSettings.BitmapType;System.Drawing.Bitmap bitmap=null;try{
+public static System.Drawing.Bitmap CreatePictureFromSettings(PictureSettingProperties pictureSettings,IView view){PrintoutPicture bitmapType=(PrintoutPicture)pictureSettings.BitmapType;System.Drawing.Bitmap bitmap=null;try{
 ViewMap2D viewMap = (view.ViewMap as ViewMap2D);
 ViewMan2D viewMan = (view.ViewMap.ViewMan as ViewMan2D);
 PsiDetailElement detail = PsiDetailElement.Find(viewMap.ViewFoil.BaseObjectList);
@@ -657,12 +657,12 @@ return null;
 }
 PsiDetailProperties savedProps = (detail.PsiProps.Clone() as PsiDetailProperties);
 PsiPrintBoxElement printBox = PsiPrintBoxElement.Find(detail.Foil);
-BBox3 bounds = PsiExportController.L(viewMan, detail, savedProps, printBox
+BBox3 bounds = PsiExportController.GetPictureBounds(viewMan, detail, savedProps, printBox
             );
 
 int pixelWidth, pixelHeight;
 RenderSqueezer renderer;
-PsiExportController.L(viewMap, viewMan, detail, printBox, bounds, out pixelWidth, out pixelHeight,
+PsiExportController.CreateRenderer(viewMap, viewMan, detail, printBox, bounds, out pixelWidth, out pixelHeight,
             out renderer
 );
 
@@ -759,7 +759,7 @@ return new System.Drawing.Bitmap(typeof(PsiTherm), TF.L(29628));
 /// with bounds 2 wide and 4 deep gives widthRatio 0.5, so the image is 400 x 600. Without a print
 /// box, the configured size is used unchanged.
 /// </summary>
-internal static void L(ViewMap2D viewMap,ViewMan2D viewMan,PsiDetailElement detail,PsiPrintBoxElement printBox,BBox3 bounds,out int pixelWidth,out int pixelHeight,out RenderSqueezer renderer){pixelWidth=Math.Max(100,detail.PsiProps.PrintPixelWidth1);pixelHeight=Math.Max(100,detail.PsiProps.PrintPixelHeight1);if (printBox!=null){if (bounds.Width< bounds.Depth){
+internal static void CreateRenderer(ViewMap2D viewMap,ViewMan2D viewMan,PsiDetailElement detail,PsiPrintBoxElement printBox,BBox3 bounds,out int pixelWidth,out int pixelHeight,out RenderSqueezer renderer){pixelWidth=Math.Max(100,detail.PsiProps.PrintPixelWidth1);pixelHeight=Math.Max(100,detail.PsiProps.PrintPixelHeight1);if (printBox!=null){if (bounds.Width< bounds.Depth){
 double widthRatio = (bounds.Width / bounds.Depth);
 
 pixelWidth = (int)(pixelWidth * widthRatio);}if (bounds.Width> bounds.Depth){
@@ -768,7 +768,7 @@ double heightRatio = (bounds.Depth / bounds.Width);
 // The top border value is applied to all four sides. When the border depends on scale, it is
 // multiplied by the view scale (for example 0.05 at scale 20 becomes 1.0). A print box replaces
 // the contour bounds and sets the border to zero.
-pixelHeight = (int)(pixelHeight * heightRatio);}}renderer = new RenderSqueezer(bounds, new System.Drawing.Rectangle(0,0,pixelWidth,pixelHeight), viewMap.ViewFoil);renderer.ViewMan.Scale = viewMan.Scale;}internal static BBox3 L(ViewMan2D viewMan,PsiDetailElement detail,PsiDetailProperties props,PsiPrintBoxElement printBox){BBox3 bounds=null;
+pixelHeight = (int)(pixelHeight * heightRatio);}}renderer = new RenderSqueezer(bounds, new System.Drawing.Rectangle(0,0,pixelWidth,pixelHeight), viewMap.ViewFoil);renderer.ViewMan.Scale = viewMan.Scale;}internal static BBox3 GetPictureBounds(ViewMan2D viewMan,PsiDetailElement detail,PsiDetailProperties props,PsiPrintBoxElement printBox){BBox3 bounds=null;
 // This assumes the detail has at least one bound contour.
 BBox2 contourBox = detail.BoundContur[0].GetBBox();
 double border = props.PrintBorderTop;

@@ -444,7 +444,7 @@ namespace Brivelin.PlugIns.PsiTherm
 						if (btn == RID.PdfExport)
 						{
 							// Export
-							PsiExportController.aow(ptmc.PsiDetailProps); // FE-Export
+							PsiExportController.ChooseTemplates(ptmc.PsiDetailProps); // FE-Export
 						}
 					}
 
@@ -552,9 +552,9 @@ namespace Brivelin.PlugIns.PsiTherm
 							Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController te = new Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController(mainCtrl);
 
 							// Button text that matches none of these produces no output.
-							if (button == RID.PdfView) te.L();
+							if (button == RID.PdfView) te.PrintWithOptions();
 							else if (button == RID.Print) te.P();
-							else if (button == RID.ExcelView) te.M();
+							else if (button == RID.ExcelView) te.DesignTemplate();
 							else if (button == RID.XLSX_View) te.T();
 						}
 					}

@@ -35,9 +35,9 @@ internal class ExportPicturesForm : Form
  /// <summary>
  /// Fills the four large boxes only. The seven side boxes are never assigned an image here.
  /// </summary>
- private void FormLoad(object sender, System.EventArgs e){IView view=owner.MainControl.TheViewRef;Bitmap bitmap=PsiExportController.L(PrintoutPicture.Layout,view);
- if(bitmap!=null)pictureTopLeft.Image=bitmap;if((bitmap=PsiExportController.L(PrintoutPicture.ThermalMesh,view))!=null)this.pictureTopRight.Image=bitmap;if((bitmap=PsiExportController.L(PrintoutPicture.Measure,view))!=null)this.pictureBottomLeft.Image=bitmap;
- if((bitmap=PsiExportController.L(PrintoutPicture.PsiResults,view))!=null)this.pictureBottomRight.Image=bitmap;}
+ private void FormLoad(object sender, System.EventArgs e){IView view=owner.MainControl.TheViewRef;Bitmap bitmap=PsiExportController.CreatePicture(PrintoutPicture.Layout,view);
+ if(bitmap!=null)pictureTopLeft.Image=bitmap;if((bitmap=PsiExportController.CreatePicture(PrintoutPicture.ThermalMesh,view))!=null)this.pictureTopRight.Image=bitmap;if((bitmap=PsiExportController.CreatePicture(PrintoutPicture.Measure,view))!=null)this.pictureBottomLeft.Image=bitmap;
+ if((bitmap=PsiExportController.CreatePicture(PrintoutPicture.PsiResults,view))!=null)this.pictureBottomRight.Image=bitmap;}
  protected override void Dispose( bool disposing ){if( disposing && components != null )components.Dispose();base.Dispose( disposing );}
  private void InitializeComponent(){this.pictureTopLeft = new PictureBox();this.pictureTopRight = new PictureBox();this.pictureBottomLeft = new PictureBox();this.pictureBottomRight = new PictureBox();
  this.pictureSide1 = new PictureBox();this.pictureSide2 = new PictureBox();this.pictureSide3 = new PictureBox();this.pictureSide4 = new PictureBox();

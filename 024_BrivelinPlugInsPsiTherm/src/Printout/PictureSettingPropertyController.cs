@@ -51,14 +51,14 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
             int visibleIndex = 0;
             // Index 0 assumes at least one setting; an empty list would throw here.
             PictureSettingProperties visibleProps = m_dialogProperties[visibleIndex];
-            Bitmap visibleBitmap = PsiExportController.L(visibleProps,
+            Bitmap visibleBitmap = PsiExportController.CreatePictureFromSettings(visibleProps,
                 m_psiDetail.ParentView);
             // The preset is applied to a clone, so the preview never alters the settings the user
             // is editing.
             PictureSettingProperties worksProps = visibleProps.Clone() as PictureSettingProperties;
             worksProps.ApplyWorksSettingsV71();
 
-            Bitmap worksBitmap = PsiExportController.L(worksProps,
+            Bitmap worksBitmap = PsiExportController.CreatePictureFromSettings(worksProps,
                 m_psiDetail.ParentView);
 
             PictureSettingPropertyDlg dlg = new PictureSettingPropertyDlg(m_dialogProperties, visibleIndex);
@@ -110,7 +110,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                             PictureSettingProperties worksProps = e.Properties.Clone() as PictureSettingProperties;
                             worksProps.ApplyWorksSettingsV71();
 
-                            Bitmap worksBitmap = PsiExportController.L(worksProps,
+                            Bitmap worksBitmap = PsiExportController.CreatePictureFromSettings(worksProps,
                                 m_psiDetail.ParentView);
 
                             e.TheBitmap = worksBitmap;
@@ -140,7 +140,7 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                 return;
             }
 
-            Bitmap visibleBitmap = PsiExportController.L(e.Properties,
+            Bitmap visibleBitmap = PsiExportController.CreatePictureFromSettings(e.Properties,
                 m_psiDetail.ParentView);
 
             // When no bitmap could be created, TheBitmap keeps its previous value instead of being

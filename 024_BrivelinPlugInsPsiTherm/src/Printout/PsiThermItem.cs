@@ -283,13 +283,13 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                 PsiDetailProperties props = orgelement.PsiProps.Clone() as PsiDetailProperties;
                 PsiPrintBoxElement box = PsiPrintBoxElement.Find(orgelement.Foil);
 
-                Brivelin.CyMath.Geo3D.BBox3 bbox = Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController.L(orgViewMan, orgelement, props, box);
+                Brivelin.CyMath.Geo3D.BBox3 bbox = Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController.GetPictureBounds(orgViewMan, orgelement, props, box);
 
                 int topLeftX;
                 int topLeftY;
 
                 Brivelin.PlugIns.PsiTherm.Utils.RenderSqueezer dBmp;
-                Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController.L(orgViewMap, orgViewMan, orgelement, box, bbox,
+                Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController.CreateRenderer(orgViewMap, orgViewMan, orgelement, box, bbox,
                     out topLeftX, out topLeftY, out dBmp);
 
                 Brivelin.CyCore.Visibility viz = dBmp.ViewMan.ViewVisibilities;
@@ -373,13 +373,13 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
                 PsiDetailProperties props = orgelement.PsiProps.Clone() as PsiDetailProperties;
                 PsiPrintBoxElement box = PsiPrintBoxElement.Find(orgelement.Foil);
 
-                Brivelin.CyMath.Geo3D.BBox3 bbox = Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController.L(orgViewMan, orgelement, props, box);
+                Brivelin.CyMath.Geo3D.BBox3 bbox = Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController.GetPictureBounds(orgViewMan, orgelement, props, box);
 
                 int topLeftX;
                 int topLeftY;
 
                 Brivelin.PlugIns.PsiTherm.Utils.RenderSqueezer dBmp;
-                Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController.L(orgViewMap, orgViewMan, orgelement, box, bbox,
+                Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController.CreateRenderer(orgViewMap, orgViewMan, orgelement, box, bbox,
                     out topLeftX, out topLeftY, out dBmp);
 
                 Brivelin.CyCore.Visibility viz = dBmp.ViewMan.ViewVisibilities;

@@ -138,7 +138,7 @@ namespace PsiMain.Printout
                         XmlNode xn52 = CreateTextXmlNode(xmlelem20, "MultiTemperatureCalculation", psiDetail.PsiProps.CalcWithMultiTemp.ToString()); // Vordefiinition
                         XmlNode xn53 = CreateTextXmlNode(xmlelem20, "ModuleCalcType", psiDetail.PsiProps.ModuleCalcType.ToString()); // Vordefiinition
 
-                        foreach (PsiThermItem psiExport in Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController.L(psiDetail))
+                        foreach (PsiThermItem psiExport in Brivelin.PlugIns.PsiTherm.Forms.FuExport.PsiExportController.CreatePrintItemsForDetail(psiDetail))
                         {
 
                             restartNumberForClipboard++;
