@@ -382,11 +382,6 @@ namespace A
             return IsCorner(Polygons, point);
         }
 
-        public bool P(Vector2 point)
-        {
-            return IsCorner(Polygons, point);
-        }
-
         /// <summary>The point is a corner of the module part's symbol polygon (of the zone where it has none).</summary>
         public bool IsSymbolCorner(Vector2 point)
         {

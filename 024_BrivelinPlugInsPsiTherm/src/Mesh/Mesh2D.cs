@@ -921,7 +921,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                         Vector2 vOther = otherEdge.End.ToVector2();
                                         if (module.IsOnContour(vOther) && other.IsOnContour(edge.Start.ToVector2()))
                                         {
-                                            if (!other.P(vOther))
+                                            if (!other.IsZoneCorner(vOther))
                                             {
                                                 otherEdge.End.MoveTo(edge.Start);
                                                 otherEdge.UpdateLength();
@@ -946,7 +946,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                         Vector2 vOwn = edge.Start.ToVector2();
                                         if (other.IsOnContour(vOwn) && module.IsOnContour(otherEdge.End.ToVector2()))
                                         {
-                                            if (!module.P(vOwn))
+                                            if (!module.IsZoneCorner(vOwn))
                                             {
                                                 edge.Start.MoveTo(otherEdge.End);
                                                 edge.UpdateLength();
