@@ -639,7 +639,7 @@ namespace Brivelin.PlugIns.PsiTherm
               {
                 if(ak)
                 {
-                  L(fileName, document);
+                  WriteXmlExport(fileName, document);
                 }
                 else
                 {
@@ -768,7 +768,7 @@ namespace Brivelin.PlugIns.PsiTherm
       return node;
     }
 
-    private static bool L(string fileName, Document document)
+    private static bool WriteXmlExport(string fileName, Document document)
     {
       try
       {
