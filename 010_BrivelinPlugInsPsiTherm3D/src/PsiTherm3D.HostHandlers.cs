@@ -358,7 +358,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             get
             {
-                return this.h;
+                return this.AssemblyVersion;
             }
         }
 
@@ -366,7 +366,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             get
             {
-                return this.c;
+                return this.AssemblyCompany;
             }
         }
 
@@ -374,7 +374,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             get
             {
-                return this.d;
+                return this.AssemblyDescription;
             }
         }
 
@@ -386,7 +386,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
         {
             get
             {
-                string name = this.k;
+                string name = this.AssemblyProduct;
                 if (Application.Version.Student)
                 {
                     if (w == A.CLL.L(0x223e))

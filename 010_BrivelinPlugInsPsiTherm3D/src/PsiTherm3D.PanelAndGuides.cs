@@ -62,12 +62,12 @@ namespace Brivelin.PlugIns.PsiTherm3D
         }
 
         #region Texts
-        private string h
+        private string AssemblyVersion
         {
             get { return GetType().Assembly.GetName().Version.ToString(); }
         }
 
-        private string c
+        private string AssemblyCompany
         {
             get
             {
@@ -76,7 +76,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             }
         }
 
-        private string d
+        private string AssemblyDescription
         {
             get
             {
@@ -85,7 +85,7 @@ namespace Brivelin.PlugIns.PsiTherm3D
             }
         }
 
-        private string k
+        private string AssemblyProduct
         {
             get
             {
