@@ -89,7 +89,7 @@ namespace Brivelin.PlugIns.PsiTherm
         private static int imgIndexRenderTool;
         private static int imgIndexRenderWordIconTool;
 
-        private string h
+        private string AssemblyCompany
         {
             get
             {
@@ -98,7 +98,7 @@ namespace Brivelin.PlugIns.PsiTherm
             }
         }
 
-        private string k
+        private string AssemblyDescription
         {
             get
             {

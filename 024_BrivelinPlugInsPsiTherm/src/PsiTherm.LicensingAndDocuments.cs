@@ -311,12 +311,12 @@ namespace Brivelin.PlugIns.PsiTherm
 
     public string Description
     {
-      get { return k; }
+      get { return AssemblyDescription; }
     }
 
     public string Author
     {
-      get { return h; }
+      get { return AssemblyCompany; }
     }
 
     /// <summary>
