@@ -768,10 +768,6 @@ namespace Brivelin.PlugIns.PsiTherm3D
             }
         }
 
-        private void L(CancelEventArgs L)
-        {
-        }
-
         /// <summary>
         /// Points the main control, mainControl, at the current detail's properties for the given view. Errors
         /// are ignored.
