@@ -22,12 +22,6 @@ namespace Brivelin.PlugIns.PsiTherm
         /// <summary>The IOManager registry id of the module file type.</summary>
         internal static int PsiThermPlugInName { get { return psiTherm != null ? psiTherm.m_iOIdModuleSymbol : 0; } }
 
-        /// <summary>The detail of the main control.</summary>
-        internal static PsiDetailElement GetData()
-        {
-            return GetMainControlElement();
-        }
-
         internal static void ChangeDrawingProperties(PsiEventArgs args)
         {
             OnClicked(args);

@@ -127,7 +127,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
 
                 if (psiProps == null)
                 {
-                    psiProps = PsiTherm.GetData();
+                    psiProps = PsiTherm.GetMainControlElement();
                 }
 
                 UpdateDialogDataResult result = UpdateDialogDataResult.None;
@@ -335,7 +335,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Pages
 
                 if (psiProps == null)
                 {
-                    psiProps = PsiTherm.GetData();
+                    psiProps = PsiTherm.GetMainControlElement();
                 }
 
 
