@@ -45,7 +45,7 @@ namespace Brivelin.PlugIns.PsiTherm
         /// <summary>Results are exported next to a saved drawing.</summary>
         private static bool ak;
         /// <summary>The plug-in tools were added to the toolbar for the active detail view.</summary>
-        private static bool bk;
+        private static bool toolbarToolsAdded;
         /// <summary>The plug-in data string names the ISO edition.</summary>
         private bool m_bIsISO;
         /// <summary>Registry id of the module file type (IOManager).</summary>

@@ -845,7 +845,7 @@ namespace Brivelin.PlugIns.PsiTherm
           }
         }
         // This flag is cleared only when the whole pass succeeds; an exception leaves it set.
-        bk = false;
+        toolbarToolsAdded = false;
       }
       catch(Exception ex)
       {

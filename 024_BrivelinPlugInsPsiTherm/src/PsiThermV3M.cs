@@ -335,9 +335,9 @@ namespace Brivelin.PlugIns.PsiTherm
                     // The plug-in tools are added to the main toolbar only once. The flag is
                     // cleared again in MyPsiTherm_EndNew, so after a new document the next detail
                     // view activates them again.
-                    if (!bk)
+                    if (!toolbarToolsAdded)
                     {
-                        bk = true;
+                        toolbarToolsAdded = true;
 
                         //! Infragistic Toolbartools for PsiTherm hinzufügen
                         object MyCategory = Application.MDIParent.CategoryGetToolObject(categoryToolsData.CategoryID);
@@ -446,7 +446,7 @@ namespace Brivelin.PlugIns.PsiTherm
         {
             // Resetting the flag lets the next activated detail view add the plug-in tools to the
             // toolbar again.
-            bk = false;
+            toolbarToolsAdded = false;
 
             if (e.Document != null)
             {
@@ -693,7 +693,7 @@ namespace Brivelin.PlugIns.PsiTherm
         /// </summary>
         void SuperTools_ResetCategory()
         {
-            bk = false;
+            toolbarToolsAdded = false;
         }
 
         void SuperTools_OnEndCategoryRemove(IView aView)
