@@ -43,7 +43,7 @@ namespace Brivelin.PlugIns.PsiTherm
         /// <summary>The licence seller (or the data key of the plug-in data string).</summary>
         private static string aj;
         /// <summary>Results are exported next to a saved drawing.</summary>
-        private static bool ak;
+        private static bool exportResultsOnSave;
         /// <summary>The plug-in tools were added to the toolbar for the active detail view.</summary>
         private static bool toolbarToolsAdded;
         /// <summary>The plug-in data string names the ISO edition.</summary>

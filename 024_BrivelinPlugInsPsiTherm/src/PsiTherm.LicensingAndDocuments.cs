@@ -633,11 +633,11 @@ namespace Brivelin.PlugIns.PsiTherm
 
               string fileName = e.Document.DocumentFileName.Replace(TF.L(6613), TF.L(6626));
               // Only file names holding the marker after position 0 take part in the export. When
-              // export is off (ak false), an existing export file is deleted so no stale results
+              // export is off (exportResultsOnSave false), an existing export file is deleted so no stale results
               // are left behind.
               if(fileName.IndexOf(TF.L(6635)) > 0)
               {
-                if(ak)
+                if(exportResultsOnSave)
                 {
                   WriteXmlExport(fileName, document);
                 }
