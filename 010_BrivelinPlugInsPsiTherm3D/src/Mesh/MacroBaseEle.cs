@@ -379,14 +379,14 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             return null;
         }
         /// <summary>
-        /// Sums the per-face contributions from face.L; an empty face array gives 0.
+        /// Sums the per-face contributions from face.CalcVolumeContribution; an empty face array gives 0.
         /// </summary>
         private static double CalcFacesVolume(MacroMesh mesh, MacroSolidSurface[] faces)
         {
             double sum = 0;
             foreach (MacroSolidSurface face in faces)
             {
-                double spat = face.L(mesh);
+                double spat = face.CalcVolumeContribution(mesh);
                 sum += spat;
             }
             return sum;
@@ -403,7 +403,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 
             foreach (MacroSolidSurface face in faces)
             {
-                pos += face.aba(mesh);
+                pos += face.CalcCenterContribution(mesh);
             }
             pos /= volume;
             return pos;
@@ -577,7 +577,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
                 {
                     if (checkQuads)
                     {
-                        if (face.abb(mesh))
+                        if (face.HasSeveralPlanes(mesh))
                         {
                             // The quad test runs only when checkQuads is set; a Failed result
                             // returns at once, so faces handled earlier in the loop keep their
@@ -592,7 +592,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
 
                                     //Abstand berechnen
                                     bool currentOnline = false;
-                                    if (face.L(mesh, aPlane, oppositIndex, ref currentOnline))
+                                    if (face.CompareNodePlane(mesh, aPlane, oppositIndex, ref currentOnline))
                                     {
                                         if (currentOnline)
                                             return CutUpResult.Failed;
@@ -695,7 +695,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
             {
                 // The cut routines work on newFaces and newTetras; faceList and cutUpList change
                 // only when a cut returns Done.
-                List<MacroSolidSurface> newFaces = MacroSolidSurface.L(faceList);
+                List<MacroSolidSurface> newFaces = MacroSolidSurface.CopyList(faceList);
 
                 List<MacroBaseEle> newTetras = new List<MacroBaseEle>();
 

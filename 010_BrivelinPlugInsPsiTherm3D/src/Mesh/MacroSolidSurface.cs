@@ -208,7 +208,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
     /// Fans triangles from node 0 and adds up a volume integral for each one (the 1/6 term); the
     /// result is signed and depends on the winding order.
     /// </summary>
-    internal double L(MacroMesh mesh)
+    internal double CalcVolumeContribution(MacroMesh mesh)
     {
       double L1 = 0d;
 
@@ -247,7 +247,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
     /// <summary>
     /// Same fan as above, but collecting second-moment terms per axis weighted by 1/24.
     /// </summary>
-    internal Vector3 aba(MacroMesh mesh)
+    internal Vector3 CalcCenterContribution(MacroMesh mesh)
     {
       if (indexList.Length < 3)
       {
@@ -281,7 +281,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
     /// Untersucht ob Oberflaeche aus einer oder mehreren Arten von Flaechen besteht
     /// </summary>
     /// <returns>true: mehrere Arten von Flaechen</returns>
-    internal bool abb(MacroMesh mesh)
+    internal bool HasSeveralPlanes(MacroMesh mesh)
     {
 
       if (indexList.Length > 3)   // Nur bei mehr als 3 Knoten lassen sich "verschiedene" Flächen darstellen
@@ -314,7 +314,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
       return false;
     }
 
-    internal bool L(MacroMesh mesh, Plane cut, int i, ref bool flag)
+    internal bool CompareNodePlane(MacroMesh mesh, Plane cut, int i, ref bool flag)
     {
       int polygonLength1 = indexList.Length;
       Vector3 Vstart = mesh.coords[indexList[i]].coord;
@@ -354,7 +354,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Mesh
       return true;
     }
 
-    internal static List<MacroSolidSurface> L(List<MacroSolidSurface> arrSf1)
+    internal static List<MacroSolidSurface> CopyList(List<MacroSolidSurface> arrSf1)
     {
       List<MacroSolidSurface> returnSf = 
         new List<MacroSolidSurface>();
