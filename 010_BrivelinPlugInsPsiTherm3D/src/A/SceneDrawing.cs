@@ -33,9 +33,9 @@ namespace A
 
         #region lines
 
-        internal static void L(ISceneNode parentNode, Solid solid, Color color, float width, bool stayOnTop)
+        internal static void AddSolidLines(ISceneNode parentNode, Solid solid, Color color, float width, bool stayOnTop)
         {
-            SceneDrawing.L(parentNode, solid, new Color4(color), width, stayOnTop);
+            SceneDrawing.AddSolidLines(parentNode, solid, new Color4(color), width, stayOnTop);
         }
 
         /// <summary>
@@ -43,7 +43,7 @@ namespace A
         /// its last point back to the first. A contour with n points gives n lines, so a triangle
         /// gives 3.
         /// </summary>
-        internal static void L(ISceneNode parentNode, Solid solid, Color4 color, float width, bool stayOnTop)
+        internal static void AddSolidLines(ISceneNode parentNode, Solid solid, Color4 color, float width, bool stayOnTop)
         {
             foreach (Poly3Ex poly in solid.FacesPolys())
             {
@@ -92,7 +92,7 @@ namespace A
         /// solid count are cleared but get no outline. Any exception is swallowed, so a failed
         /// redraw leaves the scene half updated.
         /// </summary>
-        internal static void L(BConstructionalElement element, ISceneNode sceneNode)
+        internal static void RedrawOutlines(BConstructionalElement element, ISceneNode sceneNode)
         {
             try
             {
@@ -135,7 +135,7 @@ namespace A
 
                             if (j < element.Solids.Count)
                             {
-                                SceneDrawing.L(node2, element.Solids[j], Color.FromArgb(255, 0, 0), 2f, false);
+                                SceneDrawing.AddSolidLines(node2, element.Solids[j], Color.FromArgb(255, 0, 0), 2f, false);
                             }
                         }
                     }
@@ -174,7 +174,7 @@ namespace A
 
                                 if (i < element.Solids.Count)
                                 {
-                                    SceneDrawing.L(node4, element.Solids[i], Color.Red, 2f, false);
+                                    SceneDrawing.AddSolidLines(node4, element.Solids[i], Color.Red, 2f, false);
                                 }
                             }
                         }
@@ -191,7 +191,7 @@ namespace A
 
                                 if (i < element.Solids.Count)
                                 {
-                                    SceneDrawing.L(node5, element.Solids[i], Color.Black, 2f, false);
+                                    SceneDrawing.AddSolidLines(node5, element.Solids[i], Color.Black, 2f, false);
                                 }
                             }
                         }
@@ -226,7 +226,7 @@ namespace A
 
                         for (int i = 0; i < element.Solids.Count; i++)
                         {
-                            SceneDrawing.L(node1, element.Solids[i], Color.Red, 2f, false);
+                            SceneDrawing.AddSolidLines(node1, element.Solids[i], Color.Red, 2f, false);
                         }
 
                         return true;
@@ -245,7 +245,7 @@ namespace A
         /// Wireframe elements are handled by TryDrawWireframe and return early. If there is no current detail or
         /// it has no properties, nothing changes.
         /// </summary>
-        internal static void L(BConstructionalElement element, SuperElement3DProperties superProps, ISceneNode sceneNode)
+        internal static void ApplyRepresentationMode(BConstructionalElement element, SuperElement3DProperties superProps, ISceneNode sceneNode)
         {
             try
             {
@@ -271,13 +271,13 @@ namespace A
                             {
                                 case eDrawingElementRepresentationMode.replacementRepresentation:
                                     {
-                                        SceneDrawing.L(element, sceneNode, Color.Black, 0.8);
+                                        SceneDrawing.SetTransparency(element, sceneNode, Color.Black, 0.8);
                                     }
                                     break;
 
                                 default:
                                     {
-                                        SceneDrawing.L(element, sceneNode, Color.Black, 1.0);
+                                        SceneDrawing.SetTransparency(element, sceneNode, Color.Black, 1.0);
                                     }
                                     break;
                             }
@@ -291,7 +291,7 @@ namespace A
                                 case eDrawingElementRepresentationMode.boundarys:
                                 case eDrawingElementRepresentationMode.adiabat:
                                     {
-                                        SceneDrawing.L(element, sceneNode, Color.Black, 1.0);
+                                        SceneDrawing.SetTransparency(element, sceneNode, Color.Black, 1.0);
                                     }
                                     break;
 
@@ -302,11 +302,11 @@ namespace A
                                         // further into the background.
                                         if (!detailProps.DrawUValueAreaElements)
                                         {
-                                            SceneDrawing.L(element, sceneNode, Color.Black);
+                                            SceneDrawing.SetTransparency(element, sceneNode, Color.Black);
                                         }
                                         else
                                         {
-                                            SceneDrawing.L(element, sceneNode, Color.Black, 0.85);
+                                            SceneDrawing.SetTransparency(element, sceneNode, Color.Black, 0.85);
                                         }
                                     }
                                     break;
@@ -317,7 +317,7 @@ namespace A
                                         // elements become opaque and have their outlines removed.
                                         if (superProps.IsHole)
                                         {
-                                            SceneDrawing.L(element, sceneNode, Color.Black);
+                                            SceneDrawing.SetTransparency(element, sceneNode, Color.Black);
                                         }
                                         else
                                         {
@@ -356,7 +356,7 @@ namespace A
         /// display. All faces go into the first geometry node. If materials is empty, one base
         /// material is created.
         /// </summary>
-        internal static ISceneNode L(ISuperElement3D superElement, IMaterialList materials)
+        internal static ISceneNode CreateMeshFacesNode(ISuperElement3D superElement, IMaterialList materials)
         {
             try
             {
@@ -543,7 +543,7 @@ namespace A
                             // node.
                             if (!boundFaces)
                             {
-                                ISceneNode node5 = SceneDrawing.L(superElement3D2, element.VisualizationMaterials);
+                                ISceneNode node5 = SceneDrawing.CreateMeshFacesNode(superElement3D2, element.VisualizationMaterials);
 
                                 if (node5 != null)
                                 {
@@ -680,20 +680,20 @@ namespace A
         /// <summary>
         /// Half-transparent variant: transparency 0.5 with a width-1 outline in the same colour.
         /// </summary>
-        internal static void L(BConstructionalElement element, ISceneNode sceneNode, Color color)
+        internal static void SetTransparency(BConstructionalElement element, ISceneNode sceneNode, Color color)
         {
-            SceneDrawing.L(element, sceneNode, color, 0.5);
+            SceneDrawing.SetTransparency(element, sceneNode, color, 0.5);
         }
-        internal static void L(BConstructionalElement element, ISceneNode sceneNode, Color color, double transparency)
+        internal static void SetTransparency(BConstructionalElement element, ISceneNode sceneNode, Color color, double transparency)
         {
-            SceneDrawing.L(element, sceneNode, color, color, 1f, transparency);
+            SceneDrawing.SetTransparency(element, sceneNode, color, color, 1f, transparency);
         }
         /// <summary>
         /// Makes sure there is at least one child, then gives every child the requested
         /// transparency. A child is outlined only if it has no lines yet, so repeated calls don't
         /// stack lines. Child i pairs with Solids[i]. fillColor is not used here.
         /// </summary>
-        internal static void L(BConstructionalElement element, ISceneNode sceneNode, Color fillColor, Color lineColor, float width, double transparency)
+        internal static void SetTransparency(BConstructionalElement element, ISceneNode sceneNode, Color fillColor, Color lineColor, float width, double transparency)
         {
             if (sceneNode.ChildCount < 1)
             {
@@ -719,7 +719,7 @@ namespace A
                         {
                             if (i < element.Solids.Count)
                             {
-                                SceneDrawing.L(node2, element.Solids[i], lineColor, width, false);
+                                SceneDrawing.AddSolidLines(node2, element.Solids[i], lineColor, width, false);
                             }
                         }
                         catch
@@ -733,7 +733,7 @@ namespace A
         /// Replaces all children with one new geometry node that carries the outlines of every
         /// solid.
         /// </summary>
-        internal static void L(BConstructionalElement element, ISceneNode sceneNode, Color color, float width, bool stayOnTop)
+        internal static void ReplaceWithOutlines(BConstructionalElement element, ISceneNode sceneNode, Color color, float width, bool stayOnTop)
         {
             sceneNode.RemoveChildren();
 
@@ -743,7 +743,7 @@ namespace A
 
             for (int i = 0; i < element.Solids.Count; i++)
             {
-                SceneDrawing.L(node, element.Solids[i], color, width, stayOnTop);
+                SceneDrawing.AddSolidLines(node, element.Solids[i], color, width, stayOnTop);
             }
 
         }
@@ -757,7 +757,7 @@ namespace A
         /// hidden or the mode is boundarys, and true otherwise, including on an exception or when
         /// there is no current detail.
         /// </summary>
-        internal static bool L(BConstructionalElement element, SuperElement3DProperties superProps)
+        internal static bool SetupFilledMaterial(BConstructionalElement element, SuperElement3DProperties superProps)
         {
             try
             {
@@ -824,7 +824,7 @@ namespace A
         /// more, each element is scaled about its own centre. Each node gets its own material, but
         /// every face is written to the first node.
         /// </summary>
-        internal static ISceneNode L(IMaterialList materials, BaseList<MacroBaseEle> elements, double scale)
+        internal static ISceneNode CreateElementsNode(IMaterialList materials, BaseList<MacroBaseEle> elements, double scale)
         {
             try
             {
@@ -968,7 +968,7 @@ namespace A
         /// as texture coordinates. A null or empty solid list gives an empty geometry node. Each
         /// solid is scaled about its centre of mass unless scale is within 0.0001 of 1.
         /// </summary>
-        internal static ISceneNode L(IMaterialList materials, BaseList<Solid> solids, double scale)
+        internal static ISceneNode CreateSolidsNode(IMaterialList materials, BaseList<Solid> solids, double scale)
         {
             try
             {
@@ -1102,7 +1102,7 @@ namespace A
         /// Finds the Plot2DElement of the first 2D view whose view manager equals viewMan. It
         /// returns null if there is none.
         /// </summary>
-        internal static Plot2DElement L(ViewMan2D viewMan)
+        internal static Plot2DElement FindPlot2DElement(ViewMan2D viewMan)
         {
             Plot2DElement result = null;
 
@@ -1130,7 +1130,7 @@ namespace A
         /// <summary>
         /// Returns false for holes and true for everything else.
         /// </summary>
-        internal static bool L(ISuperElement3D superElement, ViewMan2D viewMan)
+        internal static bool IsNotHole(ISuperElement3D superElement, ViewMan2D viewMan)
         {
             if (superElement.SuperProps.IsHole)
             {
@@ -1149,7 +1149,7 @@ namespace A
         /// view's own plot mode wins over the detail's mode. Mode nothing sets drawNothing, and
         /// outline-only mode inserts nothing.
         /// </summary>
-        internal static void L(ISuperElement3D superElement, ViewMan2D viewMan, out bool drawNothing)
+        internal static void InsertVisibleSurfaceFills(ISuperElement3D superElement, ViewMan2D viewMan, out bool drawNothing)
         {
             drawNothing = false;
 
@@ -1168,7 +1168,7 @@ namespace A
 
                 BConstructionalElement bConstructionalElement = superElement as BConstructionalElement;
 
-                Plot2DElement plot2DElement = SceneDrawing.L(viewMan);
+                Plot2DElement plot2DElement = SceneDrawing.FindPlot2DElement(viewMan);
 
                 if (plot2DElement != null)
                 {

@@ -513,7 +513,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 				try
 				{
 					ISceneNode node = base.GetVisualizationObject();
-					SceneDrawing.L((BConstructionalElement)this, (ISceneNode)this.visualizationObject);
+					SceneDrawing.RedrawOutlines((BConstructionalElement)this, (ISceneNode)this.visualizationObject);
 					return this.visualizationObject;
 				}
 				catch
@@ -539,7 +539,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 					material.BaseTexture = null;
 
 					// The visible node is tinted with the boundary colour and a black outline.
-					SceneDrawing.L(this, this.visualizationObject, props.BoundColor, Color.Black, 1f, 0d);
+					SceneDrawing.SetTransparency(this, this.visualizationObject, props.BoundColor, Color.Black, 1f, 0d);
 				}
 			}
 			return this.visualizationObject;

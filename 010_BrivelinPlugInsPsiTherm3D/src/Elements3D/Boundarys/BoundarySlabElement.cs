@@ -589,7 +589,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
                 try
                 {
                     ISceneNode baseNode = base.GetVisualizationObject();
-                    SceneDrawing.L(this, visualizationObject);
+                    SceneDrawing.RedrawOutlines(this, visualizationObject);
                     return visualizationObject;
                 }
                 catch { }
@@ -616,7 +616,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
                     faceMaterial.DiffuseIntensity = 0.9;
                     faceMaterial.SpecularIntensity = 0;
                     faceMaterial.BaseTexture = null;
-                    SceneDrawing.L(this, visualizationObject, boundProps.BoundColor, 0.75);
+                    SceneDrawing.SetTransparency(this, visualizationObject, boundProps.BoundColor, 0.75);
                 }
             }
             return visualizationObject;

@@ -253,7 +253,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
         public override void Insert2DRep(ViewMan2D viewMan)
         {
             // Elements hidden in this view add nothing, not even the base representation.
-            if (!SceneDrawing.L(this, viewMan))
+            if (!SceneDrawing.IsNotHole(this, viewMan))
             {
                 return;
             }
@@ -269,7 +269,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                     // representation is drawn at priority 6.
                     DrawingPriority = 6;
                     bool alreadyHandled;
-                    SceneDrawing.L(this, viewMan, out alreadyHandled);
+                    SceneDrawing.InsertVisibleSurfaceFills(this, viewMan, out alreadyHandled);
                     // When the section drawing has handled the element, the base representation is
                     // skipped so it is not drawn twice.
                     if (alreadyHandled)
@@ -453,7 +453,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                     try
                     {
                         base.GetVisualizationObject();
-                        SceneDrawing.L(this, visualizationObject);
+                        SceneDrawing.RedrawOutlines(this, visualizationObject);
                         return visualizationObject;
                     }
                     catch
@@ -465,7 +465,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                 
                 // SuperProps may be null here; any exception ends up in the outer catch, which
                 // returns the object as built so far.
-                SceneDrawing.L(this, SuperProps, visualizationObject);
+                SceneDrawing.ApplyRepresentationMode(this, SuperProps, visualizationObject);
 
                 if (transparentSolidList == null)
                 {
@@ -494,7 +494,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
         public override void Insert3DRep(ViewMan3D viewMan)
         {
             // Whether the element shows in 3D is decided by its super-element properties.
-            if (SceneDrawing.L(this, SuperProps))
+            if (SceneDrawing.SetupFilledMaterial(this, SuperProps))
             {
                 base.Insert3DRep(viewMan);
             }

@@ -152,7 +152,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
         public override void Insert2DRep(ViewMan2D viewMan)
         {
             // Nothing is drawn when the element is not to be placed in this view.
-            if (!SceneDrawing.L(this, viewMan))
+            if (!SceneDrawing.IsNotHole(this, viewMan))
                 return;
 
             if (viewMan is ViewManSection)
@@ -166,7 +166,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                 {
                     DrawingPriority = 6;
                     bool isCut;
-                    SceneDrawing.L(this, viewMan, out isCut);
+                    SceneDrawing.InsertVisibleSurfaceFills(this, viewMan, out isCut);
                     if (isCut)
                         return;
                 }
@@ -337,7 +337,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                     {
                         ISceneNode visuNode = base.GetVisualizationObject();
                         // anzeigen von Makroelementen
-                        SceneDrawing.L(this, visualizationObject);
+                        SceneDrawing.RedrawOutlines(this, visualizationObject);
                         return visualizationObject;
                     }
                     catch { }
@@ -347,7 +347,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
                 // part.
                 ISceneNode visuNodeAll = base.GetVisualizationObject();
                 // anzeigen von Makroelementen
-                SceneDrawing.L(this, SuperProps, visualizationObject);
+                SceneDrawing.ApplyRepresentationMode(this, SuperProps, visualizationObject);
 
                 // zeichnen der transparenten injections
                 if (transparentSolidList == null) return visualizationObject;
@@ -374,7 +374,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Superelements
             {
                 // Exceptions are swallowed, so a failing element is simply missing from the 3D
                 // view.
-                if (SceneDrawing.L(this, SuperProps))
+                if (SceneDrawing.SetupFilledMaterial(this, SuperProps))
                     base.Insert3DRep(viewMan);
             }
             catch

@@ -450,7 +450,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue
                 try
                 {
                     base.GetVisualizationObject();
-                    SceneDrawing.L(this, visualizationObject);
+                    SceneDrawing.RedrawOutlines(this, visualizationObject);
                     return visualizationObject;
                 }
                 catch
@@ -486,7 +486,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.UValue
                         mat.DiffuseIntensity = 1;
                         mat.SpecularIntensity = 0;
                         mat.BaseTexture = null;
-                        SceneDrawing.L(this, visualizationObject, color, System.Drawing.Color.Black, 1f, 0);
+                        SceneDrawing.SetTransparency(this, visualizationObject, color, System.Drawing.Color.Black, 1f, 0);
                     }
                 }
             }
