@@ -19,7 +19,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
         #region Private Static Methods
 
-        private static void M(Elements.BaseWall wall, BaseObjectCollList baseObjectCollList, IntersectionLocation intersectionLocation)
+        private static void JoinWallGroup(Elements.BaseWall wall, BaseObjectCollList baseObjectCollList, IntersectionLocation intersectionLocation)
         {
             if ((null == baseObjectCollList) || (intersectionLocation == IntersectionLocation.None))
                 return;
@@ -118,7 +118,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                     {
                         // Two or more walls crossing at the same place are handled together as one
                         // group.
-                        WallIntersector.L(wall, intersectionLocation, baseObjectCollList2);
+                        WallIntersector.JoinWallChain(wall, intersectionLocation, baseObjectCollList2);
                     }
 
                     baseObjectCollList2.Clear();
@@ -162,7 +162,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
             if (flag5)
             {
-                WallIntersector.L(wall, intersectionLocation, baseObjectCollList);
+                WallIntersector.JoinWallChain(wall, intersectionLocation, baseObjectCollList);
                 return;
             }
 
@@ -355,7 +355,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// Between on that wall's own side, every third wall the two share is relinked to the wall
         /// beside it, using the location that is not Between.
         /// </summary>
-        private static void P(Elements.BaseWall baseWall)
+        private static void RepairBetweenLinks(Elements.BaseWall baseWall)
         {
             Elements.BaseWall baseWall2 = null;
 
@@ -415,9 +415,9 @@ namespace Brivelin.CyAEC.Elements.Wall
 
         /// <summary>
         /// Joins the wall with every wall linked at the given location. A single partner is joined
-        /// directly, while several partners are gathered and handled as a group through M.
+        /// directly, while several partners are gathered and handled as a group through JoinWallGroup.
         /// </summary>
-        private static void P(Elements.BaseWall baseWall, IntersectionLocation intersected, BaseObjectCollList walls)
+        private static void JoinLinkedWalls(Elements.BaseWall baseWall, IntersectionLocation intersected, BaseObjectCollList walls)
         {
             System.Collections.ArrayList arrayList = new System.Collections.ArrayList();
 
@@ -495,14 +495,14 @@ namespace Brivelin.CyAEC.Elements.Wall
                 }
             }
 
-            WallIntersector.M(baseWall, baseObjectCollList, intersected);
+            WallIntersector.JoinWallGroup(baseWall, baseObjectCollList, intersected);
         }
 
         /// <summary>
         /// Applies fixed joints first, the beginning and then the end. Each location is tried
         /// without range, then with range, then with the global check, until one is not None.
         /// </summary>
-        private static void U(Elements.BaseWall baseWall, CyCore.Collections.BaseObjectCollList baseObjectCollList)
+        private static void ApplyFixedJoints(Elements.BaseWall baseWall, CyCore.Collections.BaseObjectCollList baseObjectCollList)
         {
             // match with other solids?
             if (baseWall.HasFixedIntersection(true))
@@ -622,7 +622,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             CyAEC.Model.BStory story = AECManager.GetStoryFromFoil(((BaseObject)w).Document, foil);
 
             // Walls that need intersected
-            CyCore.Collections.BaseObjectCollList baseObjectCollList = L(w, foil, story, breakNewWall);
+            CyCore.Collections.BaseObjectCollList baseObjectCollList = GetTouchingWalls(w, foil, story, breakNewWall);
 
             RemoveEnclosedWalls(w, baseObjectCollList);
 
@@ -632,7 +632,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
             if (w.HasFixedIntersection())
             {
-                U(w, affectedWalls);
+                ApplyFixedJoints(w, affectedWalls);
             }
 
             try
@@ -655,16 +655,16 @@ namespace Brivelin.CyAEC.Elements.Wall
                 }
 
                 // check inner
-                P(w);
+                RepairBetweenLinks(w);
 
                 // Middle joints are resolved before end joints; end joints are only tried on sides
                 // allowed to intersect.
-                P(w, IntersectionLocation.Between, affectedWalls);
+                JoinLinkedWalls(w, IntersectionLocation.Between, affectedWalls);
 
                 if (w.intersectAtBeginning)
-                    P(w, IntersectionLocation.Beginning, affectedWalls);
+                    JoinLinkedWalls(w, IntersectionLocation.Beginning, affectedWalls);
                 if (w.intersectAtEnd)
-                    P(w, IntersectionLocation.End, affectedWalls);
+                    JoinLinkedWalls(w, IntersectionLocation.End, affectedWalls);
 
                 // if from change detect, build instantly
                 UpdateInnerEdge(w, false, affectedWalls);
@@ -776,7 +776,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             CyAEC.Model.BStory story = AECManager.GetStoryFromFoil(((BaseObject)w).Document, foil);
 
             // Walls that need intersected
-            CyCore.Collections.BaseObjectCollList baseObjectCollList = L(w, foil, story, false);
+            CyCore.Collections.BaseObjectCollList baseObjectCollList = GetTouchingWalls(w, foil, story, false);
 
             RemoveEnclosedWalls(w, baseObjectCollList);
 
@@ -799,11 +799,11 @@ namespace Brivelin.CyAEC.Elements.Wall
                 return;
 
             if (w.intersectAtBeginning)
-                P(w, IntersectionLocation.Beginning, affectedWalls);
+                JoinLinkedWalls(w, IntersectionLocation.Beginning, affectedWalls);
             if (w.intersectAtEnd)
-                P(w, IntersectionLocation.End, affectedWalls);
+                JoinLinkedWalls(w, IntersectionLocation.End, affectedWalls);
 
-            P(w, IntersectionLocation.Between, affectedWalls);
+            JoinLinkedWalls(w, IntersectionLocation.Between, affectedWalls);
 
             // if from change detected, build instantly
             UpdateInnerEdge(w, false, affectedWalls);
@@ -869,9 +869,9 @@ namespace Brivelin.CyAEC.Elements.Wall
                     AddToWallList(baseWall, affectedWalls);
                 }
 
-                L(w, IntersectionLocation.Beginning, flag);
-                L(w, IntersectionLocation.Between, true);
-                L(w, IntersectionLocation.End, flag2);
+                RemoveJoinRecordsAt(w, IntersectionLocation.Beginning, flag);
+                RemoveJoinRecordsAt(w, IntersectionLocation.Between, true);
+                RemoveJoinRecordsAt(w, IntersectionLocation.End, flag2);
 
                 if (fromChange)
                 {
@@ -964,7 +964,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             }
             else
             {
-                BaseObjectCollList walls2 = L(w, foil, story, false);
+                BaseObjectCollList walls2 = GetTouchingWalls(w, foil, story, false);
                 if (null != walls2)
                 {
                     // walls' walls are for certain situation when other walls overlapping with one wall
@@ -978,7 +978,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                         {
                             if (!walls3.Contains(w2))
                             {
-                                BaseObjectCollList walls4 = L(w2, foil, story, false);
+                                BaseObjectCollList walls4 = GetTouchingWalls(w2, foil, story, false);
                                 if (null != walls4)
                                 {
                                     foreach (Elements.BaseWall aObject in walls4)

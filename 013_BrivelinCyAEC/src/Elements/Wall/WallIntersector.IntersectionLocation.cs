@@ -19,7 +19,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 		/// <param name="P1"></param>
 		/// <param name="P2"></param>
 		/// <returns></returns>
-		private static bool K(Poly2 P1, Poly2 P2) // IN_AND_OVERLAP_OUT
+		private static bool OverlapsAtEnd(Poly2 P1, Poly2 P2) // IN_AND_OVERLAP_OUT
 		{
 			// p2L, P1Index and P2Index are never read afterwards; adding the polygons has no
 			// effect on the tests below.
@@ -28,7 +28,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 			int P2Index = p2L.Add(P2);
 
 			// Corners are indexed 0..3 around the outline; 0 and 3 sit at one end and 1 and 2 at
-			// the other, as the start and end checks in O use them. The first four blocks match
+			// the other, as the start and end checks in EndOverlapsParent use them. The first four blocks match
 			// P1's 3-2 or 0-1 side against a P2 side with either winding.
 			if (P1[3].NearEqual(P2[2]) == true)
 			{
@@ -336,15 +336,15 @@ namespace Brivelin.CyAEC.Elements.Wall
 			}
 			// Order matters: Between wins over Beginning, and Beginning over End, so a pair that
 			// passes several tests gets the earliest result.
-			if (U(p1, p2) == true)
+			if (OverlapsBetween(p1, p2) == true)
 			{
 				return IntersectionLocation.Between;
 			}
-			if (W(p1, p2) == true)
+			if (OverlapsAtBeginning(p1, p2) == true)
 			{
 				return IntersectionLocation.Beginning;
 			}
-			if (K(p1,p2) == true)
+			if (OverlapsAtEnd(p1,p2) == true)
 			{
 				return IntersectionLocation.End;
 			}
@@ -363,7 +363,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 		/// true の場合は、Top View Edges Intersected をテスト対象とする。<br/>
 		/// </param>
 		/// <returns></returns>
-		private static bool O(BaseWall wall, BaseWall parentWall, bool atStart, bool intersected)
+		private static bool EndOverlapsParent(BaseWall wall, BaseWall parentWall, bool atStart, bool intersected)
 		{
 			// y is never read; the result depends only on the point and side tests below.
 			Intersection2.PolyRelationType y =

@@ -96,14 +96,14 @@ namespace Brivelin.CyAEC.Elements.Wall
 			foreach (IntersectionWall record in wall.intersectedWalls)
 				if (record.Location == location)
 				{
-					P(wall, location, new BaseObjectCollList());
+					JoinLinkedWalls(wall, location, new BaseObjectCollList());
 					return true;
 				}
 			return false;
 		}
 
-		private static void UpdateIntersection(BaseWall wall, IntersectionLocation location) { P(wall, location, new BaseObjectCollList()); }
-		internal static void UpdateIntersection(BaseWall wall, BaseWall other, IntersectionLocation location, bool propagate) { L(other, wall, location); }
+		private static void UpdateIntersection(BaseWall wall, IntersectionLocation location) { JoinLinkedWalls(wall, location, new BaseObjectCollList()); }
+		internal static void UpdateIntersection(BaseWall wall, BaseWall other, IntersectionLocation location, bool propagate) { RemoveRecordOf(other, wall, location); }
 		private static void DetermineIntersectionLocation(BaseWall wall, IntersectionLocation location, bool block) { AdjustWall(wall, location, block); }
 		#endregion
 

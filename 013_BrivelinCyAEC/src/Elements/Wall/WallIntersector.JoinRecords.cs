@@ -10,10 +10,10 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// <summary>
         /// Removes the join records at one end of a wall from the walls it joins there. For each
         /// partner listed at that location, the partner's back-reference to this wall is deleted
-        /// and the partner is refreshed through P. This wall's own list is only read here, never
-        /// changed, so enumerating it with foreach is fine as long as P does not modify it.
+        /// and the partner is refreshed through AdjustWall. This wall's own list is only read here, never
+        /// changed, so enumerating it with foreach is fine as long as AdjustWall does not modify it.
         /// </summary>
-        private static void L(BaseWall wall, IntersectionLocation location, bool propagate)
+        private static void RemoveJoinRecordsAt(BaseWall wall, IntersectionLocation location, bool propagate)
         {
             foreach (IntersectionWall intersectionWall in wall.intersectedWalls)
             {
@@ -73,7 +73,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// location that record carried. The location parameter is not read. Only otherWall's list
         /// changes; wall keeps its own record of otherWall.
         /// </summary>
-        private static void L(BaseWall wall, BaseWall otherWall, IntersectionLocation location)
+        private static void RemoveRecordOf(BaseWall wall, BaseWall otherWall, IntersectionLocation location)
         {
             bool found = false;
             IntersectionLocation intersectionLocation = IntersectionLocation.None;
@@ -101,7 +101,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// crossing. Both polygons must have at least four indexed corners. Edges 0-1 and 2-3 are
         /// treated as the long sides and 1-2 and 3-0 as the ends, as the pairings below assume.
         /// </summary>
-        private static bool U(Poly2 poly, Poly2 other)
+        private static bool OverlapsBetween(Poly2 poly, Poly2 other)
 		{
             bool polyCornerInOther = false;
             bool otherCornerInPoly = false;
@@ -304,10 +304,10 @@ namespace Brivelin.CyAEC.Elements.Wall
 
 		/// <summary>
 		/// Decides whether poly's end at corners 0 and 3 overlaps other, with the same corner
-		/// layout assumed as in U. The order of the checks matters: the early returns for corners 1
+		/// layout assumed as in OverlapsBetween. The order of the checks matters: the early returns for corners 1
 		/// and 2 decide before any edge test.
 		/// </summary>
-		private static bool W(Poly2 poly, Poly2 other)
+		private static bool OverlapsAtBeginning(Poly2 poly, Poly2 other)
 		{
 			// The accepted joined shapes are listed here. The first is corners 0 and 1 strictly
 			// inside other while 2 or 3 stays out. The others are corners of poly that coincide

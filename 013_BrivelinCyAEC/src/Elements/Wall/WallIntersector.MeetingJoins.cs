@@ -244,7 +244,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                             }
                             break;
 
-                        // Both walls touched in their middles form a crossing. Only W(wall, other)
+                        // Both walls touched in their middles form a crossing. Only UpdateWinIntersection(wall, other)
                         // is applied and true is returned, with no trimming.
                         case IntersectionLocation.Between:
                             UpdateWinIntersection(wall, other);
@@ -447,7 +447,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// joins each neighbour pair. Lists that are null or have one item are ignored. Note that
         /// wall is inserted at index 0 of the caller's list.
         /// </summary>
-        private static void L(BaseWall wall, IntersectionLocation location, BaseObjectCollList walls)
+        private static void JoinWallChain(BaseWall wall, IntersectionLocation location, BaseObjectCollList walls)
         {
             if (walls == null || walls.Count <= 1)
             {
@@ -509,7 +509,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// covered by them. The caller's list is changed: room-dividing walls that IntersectCrossingWalls matches in a
         /// crossing are removed from it first.
         /// </summary>
-        private static void H(BaseWall wall, BaseObjectCollList walls)
+        private static void JoinWithEachWall(BaseWall wall, BaseObjectCollList walls)
         {
             BaseObjectCollList removed = new BaseObjectCollList();
             {
@@ -602,7 +602,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// angles 0 and 4.712 differ by about 3π/2 and pass. Empty lists and single walls give
         /// true.
         /// </summary>
-        private static bool H(BaseObjectCollList walls)
+        private static bool AreAllAtRightAngles(BaseObjectCollList walls)
         {
             {
                 foreach (BaseWall first in walls)
@@ -641,7 +641,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// Finds the first ordered pair of walls where each one reports a non-None location against
         /// the other. Both indices are -1 when there is no such pair.
         /// </summary>
-        private static bool U(BaseObjectCollList walls, out int firstIndex, out int secondIndex)
+        private static bool FindMutuallyLocatedPair(BaseObjectCollList walls, out int firstIndex, out int secondIndex)
         {
             firstIndex = -1;
             secondIndex = -1;
@@ -674,7 +674,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// thickest wall that is strictly thinner. Example: thicknesses 30, 30, 20 with different
         /// layers gives 0 and 1 under rule 3.
         /// </summary>
-        private static bool W(BaseObjectCollList walls, out int firstIndex, out int secondIndex)
+        private static bool PickPairByThickness(BaseObjectCollList walls, out int firstIndex, out int secondIndex)
         {
             firstIndex = -1;
             secondIndex = -1;
@@ -817,7 +817,7 @@ namespace Brivelin.CyAEC.Elements.Wall
         /// reported as Beginning. Outlines that do not relate at all give None. Any other case is
         /// decided by DetermineLocation.
         /// </summary>
-        private static IntersectionLocation T(BaseWall wall, BaseWall other)
+        private static IntersectionLocation GetLocationEndsFirst(BaseWall wall, BaseWall other)
         {
             if (IsEndConnected(wall, other, true))
             {

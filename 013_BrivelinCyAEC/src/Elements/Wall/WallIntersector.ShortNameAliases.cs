@@ -49,7 +49,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 		private static IntersectionLocation GetIntersectionLocation(BaseWall wall, BaseWall other) { return GetIntersectionLocationW1W2(wall, other, true); }
 		private static void AddAffectedWalls(BaseWall wall, BaseObjectCollList walls) { AddToWallList(wall, walls); }
 		private static void ApplyIntersectionLengths(BaseWall wall, bool includeLayout, BaseObjectCollList walls) { UpdateInnerEdge(wall, includeLayout, walls); }
-		private static void ApplyIntersections(BaseWall wall, IntersectionLocation location, BaseObjectCollList walls) { P(wall, location, walls); }
+		private static void ApplyIntersections(BaseWall wall, IntersectionLocation location, BaseObjectCollList walls) { JoinLinkedWalls(wall, location, walls); }
 		private static void AdjustWall(BaseWall wall) { ConnectInnerSegments(wall, null); }
 
 		/// <summary>Records in wall where other meets it (the stricter test first), replacing an older record.</summary>

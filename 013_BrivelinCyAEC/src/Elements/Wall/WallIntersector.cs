@@ -22,7 +22,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 		/// scan ends at the wall's own entry, so only objects listed before it in the foil are
 		/// considered. A null wall gives an empty list.
 		/// </summary>
-		static BaseObjectCollList L(BaseWall wall,CyCore.BFoil foil,BStory story,bool stopAtSelf)
+		static BaseObjectCollList GetTouchingWalls(BaseWall wall,CyCore.BFoil foil,BStory story,bool stopAtSelf)
 		{
 			BaseObjectCollList touchingWalls = new BaseObjectCollList();
 			if (wall == null)
