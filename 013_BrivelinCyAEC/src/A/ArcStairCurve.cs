@@ -392,7 +392,7 @@ namespace A
             Vector2 vector3 = new Vector2();
             if (line2.IntersectLine(new Line2(vector1, vector2), vector3) != Line2.IntersectLineResult.None)
             {
-                if (StairGeometry.L(vector3, new Line2(vector1, vector2), tolerance))
+                if (StairGeometry.IsOnSegment(vector3, new Line2(vector1, vector2), tolerance))
                 {
                     // In a frame centered on the circle and turned to the line direction, the two
                     // hits share x and have y equal to plus or minus the square root of r squared

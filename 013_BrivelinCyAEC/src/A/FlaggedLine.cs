@@ -92,9 +92,9 @@ namespace A
             Vector2 intersection = new Vector2();
             if (first.IntersectLine(second, intersection) != Line2.IntersectLineResult.No)
             {
-                if (StairGeometry.L(intersection, first, 1E-08))
+                if (StairGeometry.IsOnSegment(intersection, first, 1E-08))
                 {
-                    if (StairGeometry.L(intersection, second, 1E-08))
+                    if (StairGeometry.IsOnSegment(intersection, second, 1E-08))
                     {
                         return true;
                     }

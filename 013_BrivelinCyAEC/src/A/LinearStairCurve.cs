@@ -138,7 +138,7 @@ namespace A
             Line2 line21 = new Line2(start, end);
             if (line2.IntersectLine(line21, point) != Line2.IntersectLineResult.None)
             {
-                if (StairGeometry.L(point, line2.p1, line2.p2, tolerance))
+                if (StairGeometry.IsOnSegment(point, line2.p1, line2.p2, tolerance))
                 {
                     double num = point.x - mStartPointX;
                     double num1 = point.y - mStartPointY;
@@ -153,7 +153,7 @@ namespace A
         {
             Line2 line2 = new Line2(mStartPointX, mStartPointY, mStartPointX + Util.Cos(mDirection) * mLength, mStartPointY + Util.Sin(mDirection) * mLength);
             // A point off the line by more than the tolerance (plus 1e-8) is rejected.
-            if (StairGeometry.L(new Vector2(x, y), line2, tolerance + 1E-08))
+            if (StairGeometry.IsOnSegment(new Vector2(x, y), line2, tolerance + 1E-08))
             {
                 double num = x - mStartPointX;
                 double num1 = y - mStartPointY;

@@ -15,12 +15,12 @@ namespace A
         /// The points without those within distance of their predecessor, and without middle
         /// points where the line turns by less than direction (sine of the turn). dimension 2: x, y.
         /// </summary>
-        public static Vector2List L(int dimension, Vector2List points, double distance, double direction)
+        public static Vector2List SimplifyPoints(int dimension, Vector2List points, double distance, double direction)
         {
-            Vector2List result = M(dimension, points, distance);
+            Vector2List result = RemoveRepeatedPoints(dimension, points, distance);
             for (int i = result.Count - 2; i > 0; i--)
             {
-                if (Math.Abs(L(result[i - 1], result[i], result[i + 1])) < direction && (result[i].x - result[i - 1].x) * (result[i + 1].x - result[i].x) + (result[i].y - result[i - 1].y) * (result[i + 1].y - result[i].y) > 0.0)
+                if (Math.Abs(TurnSine(result[i - 1], result[i], result[i + 1])) < direction && (result[i].x - result[i - 1].x) * (result[i + 1].x - result[i].x) + (result[i].y - result[i - 1].y) * (result[i + 1].y - result[i].y) > 0.0)
                 {
                     result.RemoveAt(i);
                 }
@@ -31,7 +31,7 @@ namespace A
         /// <summary>
         /// The points without those within tolerance of their predecessor.
         /// </summary>
-        public static Vector2List M(int dimension, Vector2List points, double tolerance)
+        public static Vector2List RemoveRepeatedPoints(int dimension, Vector2List points, double tolerance)
         {
             if (points == null)
             {
@@ -49,13 +49,13 @@ namespace A
         }
 
         /// <returns>The angle of (dx, dy) in radians.</returns>
-        public static double L(double dy, double dx)
+        public static double Angle(double dy, double dx)
         {
             return Math.Atan2(dy, dx);
         }
 
         /// <returns>The sine of the turn from p1→p2 to p2→p3 (left positive); 0 for a point pair.</returns>
-        public static double L(Vector2 p1, Vector2 p2, Vector2 p3)
+        public static double TurnSine(Vector2 p1, Vector2 p2, Vector2 p3)
         {
             Vector2 a = p2 - p1;
             Vector2 b = p3 - p2;
@@ -72,7 +72,7 @@ namespace A
         /// The line moved parallel by offset (to its left for positive values) into result; false
         /// for a line of no length.
         /// </summary>
-        public static bool L(Line2 line, double offset, ref Line2 result)
+        public static bool TryOffsetLine(Line2 line, double offset, ref Line2 result)
         {
             Vector2 dir = line.p2 - line.p1;
             if (dir.Length < 1E-12)
@@ -85,10 +85,10 @@ namespace A
             return true;
         }
 
-        public static bool L(WalkingLineSegment line, double offset, ref WalkingLineSegment result)
+        public static bool TryOffsetSegment(WalkingLineSegment line, double offset, ref WalkingLineSegment result)
         {
             Line2 moved = null;
-            if (!L((Line2)line, offset, ref moved))
+            if (!TryOffsetLine((Line2)line, offset, ref moved))
             {
                 return false;
             }
@@ -101,10 +101,10 @@ namespace A
         /// <summary>
         /// Moves the line parallel by offset (to its left for positive values).
         /// </summary>
-        public static void L(Line2 line, double offset)
+        public static void OffsetLine(Line2 line, double offset)
         {
             Line2 moved = null;
-            if (L(line, offset, ref moved))
+            if (TryOffsetLine(line, offset, ref moved))
             {
                 line.p1 = moved.p1;
                 line.p2 = moved.p2;
@@ -112,12 +112,12 @@ namespace A
         }
 
         /// <returns>True if the point lies on the segment within tolerance.</returns>
-        public static bool L(Vector2 point, Line2 segment, double tolerance)
+        public static bool IsOnSegment(Vector2 point, Line2 segment, double tolerance)
         {
-            return L(point, segment.p1, segment.p2, tolerance);
+            return IsOnSegment(point, segment.p1, segment.p2, tolerance);
         }
 
-        public static bool L(Vector2 point, Vector2 start, Vector2 end, double tolerance)
+        public static bool IsOnSegment(Vector2 point, Vector2 start, Vector2 end, double tolerance)
         {
             Vector2 d = end - start;
             double length2 = d.x * d.x + d.y * d.y;
@@ -133,7 +133,7 @@ namespace A
         /// <summary>
         /// Puts the two values in ascending order.
         /// </summary>
-        public static void L(ref double low, ref double high)
+        public static void SortAscending(ref double low, ref double high)
         {
             if (low > high)
             {
@@ -147,7 +147,7 @@ namespace A
         /// The piece of the point list at its first (index 0) or last point, from there to the next
         /// (previous) point at least minLength away; null if there is none.
         /// </summary>
-        public static Line2 L(Vector2List points, int index, double minLength)
+        public static Line2 GetEndLine(Vector2List points, int index, double minLength)
         {
             if (points == null || points.Count < 2)
             {

@@ -151,7 +151,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             }
 
             Vector2List pOutPoint2List = CreateSpline(pList);
-            pOutPoint2List = A.StairGeometry.L(2, pOutPoint2List, dPrecision, dPrecision);
+            pOutPoint2List = A.StairGeometry.SimplifyPoints(2, pOutPoint2List, dPrecision, dPrecision);
             return pOutPoint2List;
         }
 
@@ -728,7 +728,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             // Starts the arc's end line at direction atan2 minus 180 degrees plus 2·dR (dR taken
             // in degrees) and |width| long. If that gives a straight pass, the line is turned a
             // further 90 degrees.
-            double dW = A.StairGeometry.L(dDely, dDelx) * 180.0 / Math.PI - 180.0 + 2 * dR;
+            double dW = A.StairGeometry.Angle(dDely, dDelx) * 180.0 / Math.PI - 180.0 + 2 * dR;
             WalkingLineSegment di1 = new WalkingLineSegment();
             WalkingLineSegment filar = new WalkingLineSegment(a);
             if (filar.GetLength() < 1e-8) {
@@ -776,7 +776,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             double dDelx;
             double dDely;
             a.GetDelta(out dDelx, out dDely);
-            double dW = A.StairGeometry.L(dDely, dDelx) * 180.0 / Math.PI + 2 * dR;
+            double dW = A.StairGeometry.Angle(dDely, dDelx) * 180.0 / Math.PI + 2 * dR;
             WalkingLineSegment filar = new WalkingLineSegment(a);
             WalkingLineSegment di1 = new WalkingLineSegment();
             di1.StartX = filar.EndX;
@@ -871,7 +871,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             {
                 // Left arc: the tangent at the mid point is the radius direction minus 90 degrees,
                 // put into [0, 2π).
-                dd = A.StairGeometry.L(SCN.EndY - SCN.StartY, SCN.EndX - SCN.StartX) - Math.PI * 0.5;
+                dd = A.StairGeometry.Angle(SCN.EndY - SCN.StartY, SCN.EndX - SCN.StartX) - Math.PI * 0.5;
                 if (Util.Abs(dd) < 1e-8) {
                     dd = 0;
                 }
@@ -879,7 +879,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                     dd = dd + dble; // Quadrant 3, 4 -> Win >= 0  < 360
                 }
             } else {
-                dd = A.StairGeometry.L(SCN.EndY - SCN.StartY, SCN.EndX - SCN.StartX) + Math.PI * 0.5;
+                dd = A.StairGeometry.Angle(SCN.EndY - SCN.StartY, SCN.EndX - SCN.StartX) + Math.PI * 0.5;
                 if (Util.Abs(dd) < 1e-8) {
                     dd = 0;
                 }
@@ -1379,7 +1379,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                     } else {
                         dLineOffset = dOffset;
                     }
-                    bool bNix = A.StairGeometry.L(offsetLines[i], dLineOffset, ref offsetLines[i]);
+                    bool bNix = A.StairGeometry.TryOffsetSegment(offsetLines[i], dLineOffset, ref offsetLines[i]);
                 }
                 // Cuts the first offset line with the vertical through the first step's start to
                 // get the polygon's start. The second point lies one first going and one rise
@@ -1400,7 +1400,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                     iPrev = i - 1;
                     // Offset lines of zero length are skipped and add no point.
                     if (!(offsetLines[iPrev].p1.GetDistanceTo(offsetLines[iPrev].p2) < 1e-8)) {
-                        dDelta = A.StairGeometry.L(offsetLines[iPrev].p1, offsetLines[iPrev].p2, offsetLines[i].p2);
+                        dDelta = A.StairGeometry.TurnSine(offsetLines[iPrev].p1, offsetLines[iPrev].p2, offsetLines[i].p2);
                         // If the turn at the next end point is below DirectionPrecision, the lines
                         // are taken as continuing and this line's start is used instead of an
                         // intersection.
@@ -1459,7 +1459,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             for (i = 1; i < pointCount; i++) {
                 if (!(points[i - 1].x > 1e29) && !(points[i].x > 1e29)) {
                     Line2 segment = new Line2(points[i - 1].x, points[i - 1].y, points[i].x, points[i].y);
-                    if (segment.IntersectLine(vertical, pCut) != Line2.IntersectLineResult.Parallel && A.StairGeometry.L(pCut, segment, 1e-8)) {
+                    if (segment.IntersectLine(vertical, pCut) != Line2.IntersectLineResult.Parallel && A.StairGeometry.IsOnSegment(pCut, segment, 1e-8)) {
                         dRet = pCut.y;
                         break;
                     }

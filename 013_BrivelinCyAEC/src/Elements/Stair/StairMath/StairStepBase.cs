@@ -70,8 +70,8 @@ public class StairStepBase {
       try {
          // Both position ranges are passed by reference, so this call may change them before the
          // border points are sampled.
-         A.StairGeometry.L(ref dStartPosLeft, ref dEndDistanceLeft);
-         A.StairGeometry.L(ref dStartPosRight, ref dEndDistanceRight);
+         A.StairGeometry.SortAscending(ref dStartPosLeft, ref dEndDistanceLeft);
+         A.StairGeometry.SortAscending(ref dStartPosRight, ref dEndDistanceRight);
          Poly2 polyleft = new Poly2();
          Vector2 pt=null;
          Poly2 polyright;

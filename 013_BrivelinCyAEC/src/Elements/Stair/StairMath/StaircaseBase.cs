@@ -622,7 +622,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 							// Segment of the clipped spline at its first point, ignoring parts
 							// shorter than 5 mm. If none exists, the newels built so far are
 							// returned unfinished.
-							Line2 firstLine = A.StairGeometry.L(clipped, 0, linepartLenMin);
+							Line2 firstLine = A.StairGeometry.GetEndLine(clipped, 0, linepartLenMin);
 							if (firstLine == null)
 							{
 								return solidCollList;
@@ -677,7 +677,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 									top -= 0.08;
 									endOffset = 0.0 - halfNewelWidth;
 								}
-								Line2 lastLine = A.StairGeometry.L(clipped, lastPoint, linepartLenMin);
+								Line2 lastLine = A.StairGeometry.GetEndLine(clipped, lastPoint, linepartLenMin);
 								if (lastLine == null)
 								{
 									return solidCollList;
@@ -1241,7 +1241,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					Line2 line = new Line2(vector.x, vector.y, vector2.x, vector2.y);
 					if (line.Length > 0.0001)
 					{
-						A.StairGeometry.L(line, 0.0 - distance);
+						A.StairGeometry.OffsetLine(line, 0.0 - distance);
 						line2List.Add(line);
 					}
 				}
@@ -1316,7 +1316,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			{
 				return false;
 			}
-			Vector2List vector2List = A.StairGeometry.M(2, poly.Points, 0.02);
+			Vector2List vector2List = A.StairGeometry.RemoveRepeatedPoints(2, poly.Points, 0.02);
 			if (vector2List == null)
 			{
 				return false;
@@ -1364,7 +1364,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				{
 					return null;
 				}
-				Vector2List vector2List = A.StairGeometry.M(2, offsetPoly.Points, 1E-08);
+				Vector2List vector2List = A.StairGeometry.RemoveRepeatedPoints(2, offsetPoly.Points, 1E-08);
 				if (vector2List == null)
 				{
 					return null;
@@ -1444,7 +1444,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				{
 					return false;
 				}
-				Vector2List vector2List = A.StairGeometry.M(2, offsetPoly.Points, 1E-08);
+				Vector2List vector2List = A.StairGeometry.RemoveRepeatedPoints(2, offsetPoly.Points, 1E-08);
 				if (vector2List == null)
 				{
 					return false;
