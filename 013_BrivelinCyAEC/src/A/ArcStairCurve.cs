@@ -84,7 +84,7 @@ namespace A
         {
             return mLength;
         }
-        internal override bool L(double distance)
+        internal override bool ContainsX(double distance)
         {
             // The range is half-open with a 1e-8 shift: a distance exactly at the end belongs to
             // the next segment, so two joined segments never both claim a point.
@@ -116,7 +116,7 @@ namespace A
         /// plan point lifted to that height. Points whose position fails are dropped, and any
         /// exception makes the whole result null.
         /// </summary>
-        internal override Vector3List K(Vector2List points)
+        internal override Vector3List ProfileTo3D(Vector2List points)
         {
             Vector3List vector1 = new Vector3List();
             try
@@ -225,7 +225,7 @@ namespace A
         /// example an angle of 1.5*pi gives a sweep of 0.5*pi. At or below pi the turn is clockwise
         /// and the sweep is pi minus the angle.
         /// </summary>
-        internal override void M(double radius, double angle)
+        internal override void SetArc(double radius, double angle)
         {
             if (angle > Math.PI)
             {
@@ -250,7 +250,7 @@ namespace A
         public bool IsOnCurve(double x, double y, double tolerance)
         {
             double d1 = 0;
-            return this.W(x, y, tolerance, ref d1);
+            return this.GetDistanceXY(x, y, tolerance, ref d1);
         }
         private static int Sign(double value)
         {
@@ -260,15 +260,7 @@ namespace A
                 return 1;
             return 0;
         }
-        /// <summary>
-        /// Whether the point lies on this arc (the W test without its distance).
-        /// </summary>
-        internal bool O(double x, double y, double tolerance)
-        {
-            double distance = 0;
-            return W(x, y, tolerance, ref distance);
-        }
-        internal override bool W(double x, double y, double tolerance, ref double distance)
+        internal override bool GetDistanceXY(double x, double y, double tolerance, ref double distance)
         {
             double d = 57.29577951308232;
             double d2 = 0.017453292519943295;
@@ -334,15 +326,15 @@ namespace A
             distance = num1 * num5 * d2;
             return num5 < num4 + 1E-08;
         }
-        internal override double P()
+        internal override double GetSignedRadius()
         {
             return mRadius;
         }
-        internal override double T()
+        internal override double GetMiddleX()
         {
             return mStartX + mLength / 2;
         }
-        internal override bool H(double distance, ref double angle)
+        internal override bool GetDirectionAt(double distance, ref double angle)
         {
             if (Util.Abs(mRadius) < 1E-08)
             {
@@ -364,7 +356,7 @@ namespace A
         /// the arc, the one nearer to start wins, and distance is returned as an absolute distance
         /// (mStartX plus the arc length).
         /// </summary>
-        internal override bool U(Vector2 start, Vector2 end, ref double distance, ref Vector2 point, double tolerance)
+        internal override bool FindLineIntersection(Vector2 start, Vector2 end, ref double distance, ref Vector2 point, double tolerance)
         {
             Vector2 vector = mCenter.Clone() as Vector2;
             Line2 line2 = new Line2(start, end);
@@ -432,8 +424,8 @@ namespace A
                     double num6 = 0;
                     double ci1 = 0;
                     double ci2 = 0;
-                    bool flag = W(vector5.x, vector5.y, tolerance, ref ci1);
-                    bool flag1 = W(vector4.x, vector4.y, tolerance, ref ci2);
+                    bool flag = GetDistanceXY(vector5.x, vector5.y, tolerance, ref ci1);
+                    bool flag1 = GetDistanceXY(vector4.x, vector4.y, tolerance, ref ci2);
                     if (flag && flag1)
                     {
                         double distanceTo = start.GetDistanceTo(vector5);

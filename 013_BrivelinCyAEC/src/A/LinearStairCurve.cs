@@ -52,7 +52,7 @@ namespace A
         {
             return mLength;
         }
-        internal override bool L(double distance)
+        internal override bool ContainsX(double distance)
         {
             double d = mStartX + mLength;
             double d1 = mStartX - 1E-08;
@@ -68,7 +68,7 @@ namespace A
         {
             return mLength;
         }
-        internal override Vector3List K(Vector2List points)
+        internal override Vector3List ProfileTo3D(Vector2List points)
         {
             try
             {
@@ -117,20 +117,20 @@ namespace A
             pt.y = mStartPointY + d * Util.Sin(mDirection);
             return true;
         }
-        internal override double P()
+        internal override double GetSignedRadius()
         {
             return 0;
         }
-        internal override double T()
+        internal override double GetMiddleX()
         {
             return mStartX + mLength / 2;
         }
-        internal override bool H(double distance, ref double angle)
+        internal override bool GetDirectionAt(double distance, ref double angle)
         {
             angle = mDirection;
             return true;
         }
-        internal override bool U(Vector2 start, Vector2 end, ref double distance, ref Vector2 point, double tolerance)
+        internal override bool FindLineIntersection(Vector2 start, Vector2 end, ref double distance, ref Vector2 point, double tolerance)
         {
             // The segment is rebuilt from the start point, the direction and the length, so it
             // stays consistent with GetPositionXY.
@@ -149,7 +149,7 @@ namespace A
             }
             return false;
         }
-        internal override bool W(double x, double y, double tolerance, ref double distance)
+        internal override bool GetDistanceXY(double x, double y, double tolerance, ref double distance)
         {
             Line2 line2 = new Line2(mStartPointX, mStartPointY, mStartPointX + Util.Cos(mDirection) * mLength, mStartPointY + Util.Sin(mDirection) * mLength);
             // A point off the line by more than the tolerance (plus 1e-8) is rejected.

@@ -115,7 +115,7 @@ namespace A
                   Vector2 ptE = new Vector2();
                   if (ele.GetPositionXY(ele.StartX, ref ptA)) {
                      if (ele.GetPositionXY(ele.EndX, ref ptE)) {
-                        Vector3List model = ele.K(HL);
+                        Vector3List model = ele.ProfileTo3D(HL);
                         if (ele is ArcStairCurve) {
                            foreach (Vector3 item in model) {
                               item.Tag = PP.L(53067);

@@ -98,15 +98,15 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// <summary>Checks if x lies within the coordinates of the element.</summary>
 		/// <param name="x">x ordinate.</param>
 		/// <returns>True if x is a valid ordinate of the element, else false.</returns>
-		internal virtual Boolean L(Double x)
+		internal virtual Boolean ContainsX(Double x)
 		{
 			return false;
 		}
 
-		/// <summary>Normalizes the angle within the element.</summary>
+		/// <summary>Sets the radius and the sweep of an arc element from a radius and a turn angle.</summary>
 		/// <param name="a0"></param>
 		/// <param name="a1"></param>
-		internal virtual void M(Double a0, Double a1)
+		internal virtual void SetArc(Double a0, Double a1)
 		{
 		}
 
@@ -128,25 +128,25 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			return false;
 		}
 
-		/// <summary>Get start coordinate of the element.</summary>
-		/// <returns>X value of start coordinate.</returns>
-		internal virtual Double P()
+		/// <summary>Gets the signed radius of the element (0 for a straight one).</summary>
+		/// <returns>The signed radius.</returns>
+		internal virtual Double GetSignedRadius()
 		{
 			return 0;
 		}
 
-		/// <summary>Return the end coordinate of the element.</summary>
-		/// <returns>The ending abscissa of the element</returns>
-		internal virtual Double T()
+		/// <summary>Returns the middle abscissa of the element.</summary>
+		/// <returns>The middle abscissa of the element</returns>
+		internal virtual Double GetMiddleX()
 		{
 			return 0;
 		}
 
-		/// <summary>Clips the specified line to an x offset.</summary>
+		/// <summary>Gets the direction angle of the element at an abscissa.</summary>
 		/// <param name="dOffset">Offset.</param>
 		/// <param name="dLen">(Out) Parameter value.</param>
-		/// <returns>True if the spline part can be clipped, else false.</returns>
-		internal virtual Boolean H(Double dOffset, ref Double dLen)
+		/// <returns>True if the direction can be found, else false.</returns>
+		internal virtual Boolean GetDirectionAt(Double dOffset, ref Double dLen)
 		{
 			return false;
 		}
@@ -158,18 +158,18 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// <param name="pI3">(Out) Projected point of intersection on the incoming spline part.</param>
 		/// <param name="dToleranz">Tolerance to look for intersections.</param>
 		/// <returns>True if an intersection occured, else false.</returns>
-		internal virtual Boolean U(Vector2 pR1, Vector2 pR2, ref Double pI1, ref Vector2 pI3, Double dToleranz)
+		internal virtual Boolean FindLineIntersection(Vector2 pR1, Vector2 pR2, ref Double pI1, ref Vector2 pI3, Double dToleranz)
 		{
 			return false;
 		}
 
-		/// <summary>Intersects with a line.</summary>
+		/// <summary>Gets the abscissa of a point x, y that lies on the element within a tolerance.</summary>
 		/// <param name="p1">First line parameter.</param>
 		/// <param name="p2">Second line parameter.</param>
 		/// <param name="p3">Third line parameter.</param>
 		/// <param name="s">(Out) Distance parameter.</param>
 		/// <returns>True if an intersection occured, else false.</returns>
-		internal virtual Boolean W(Double p1, Double p2, Double p3, ref Double s)
+		internal virtual Boolean GetDistanceXY(Double p1, Double p2, Double p3, ref Double s)
 		{
 			 return false;
 		}
@@ -178,7 +178,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
         /// Transforms the xSpline between distance and parameter space.
         /// </summary>
         /// <param name="commonSpline">the array of intersection points where the spline changes</param>
-        internal virtual Vector3List K(Vector2List commonSpline)
+        internal virtual Vector3List ProfileTo3D(Vector2List commonSpline)
         {
             return null;
         }

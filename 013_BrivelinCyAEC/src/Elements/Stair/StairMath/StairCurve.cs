@@ -262,7 +262,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             try {
                 if (elements == null) { return -1; }
                 for (int i = 0; i < elements.Count; i++) {
-                    if (elements[i].L(dDistance)) {
+                    if (elements[i].ContainsX(dDistance)) {
                         return i;
                     }
                 }
@@ -290,7 +290,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
         internal int GetHorizontDir(double dDistance, ref double pts) {
             int I = GetEleBeiPos(dDistance);
             if (I < 0) { return -1; }
-            if (!elements[I].H(dDistance, ref pts)) {
+            if (!elements[I].GetDirectionAt(dDistance, ref pts)) {
                 return -1;
             }
             return I;
@@ -598,7 +598,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                     elements[iRows] = new ArcStairCurve();
                 }
                 bool b = elements[iRows].SetElement(dwl1.StartX, dwl1.StartY, dwl1.EndX, dwl1.EndY);
-                elements[iRows].M(dRadius, dA);
+                elements[iRows].SetArc(dRadius, dA);
                 elements[iRows].SetStartX(length);
                 length = length + elements[iRows].GetElemLenght();
                 return true;
@@ -655,8 +655,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
 
                 dl1m.EndX = wr2a.x - drwr2 * wa.x;
                 dl1m.EndY = wr2a.y - drwr2 * wa.y;
-                if (wr1.O(dl1m.StartX, dl1m.StartY, 1e-8)) {
-                    if (wr2.O(dl1m.EndX, dl1m.EndY, 1e-8)) {
+                if (wr1.IsOnCurve(dl1m.StartX, dl1m.StartY, 1e-8)) {
+                    if (wr2.IsOnCurve(dl1m.EndX, dl1m.EndY, 1e-8)) {
                         dl1 = dl1m;
                         return true;
                     }
@@ -669,8 +669,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 dl1m1.EndX = wr2a.x - drwr2 * wa.x;
                 dl1m1.EndY = wr2a.y - drwr2 * wa.y;
 
-                if (wr1.O(dl1m1.StartX, dl1m1.StartY, 1e-8)) {
-                    if (wr2.O(dl1m1.EndX, dl1m1.EndY, 1e-8)) {
+                if (wr1.IsOnCurve(dl1m1.StartX, dl1m1.StartY, 1e-8)) {
+                    if (wr2.IsOnCurve(dl1m1.EndX, dl1m1.EndY, 1e-8)) {
                         dl1 = dl1m1;
                         return true;
                     }
@@ -693,8 +693,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             dl1a.EndX = wr2a.x + drwr2 * wa.x;
             dl1a.EndY = wr2a.y + drwr2 * wa.y;
 
-            if (wr1.O(dl1a.StartX, dl1a.StartY, 1e-8)) {
-                if (wr2.O(dl1a.EndX, dl1a.EndY, 1e-8)) {
+            if (wr1.IsOnCurve(dl1a.StartX, dl1a.StartY, 1e-8)) {
+                if (wr2.IsOnCurve(dl1a.EndX, dl1a.EndY, 1e-8)) {
                     dl1 = dl1a;
                     return true;
                 }
@@ -707,8 +707,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             dl1e.EndX = wr2a.x + drwr2 * wa.x;
             dl1e.EndY = wr2a.y + drwr2 * wa.y;
 
-            if (wr1.O(dl1e.StartX, dl1e.StartY, 1e-8)) {
-                if (wr2.O(dl1e.EndX, dl1e.EndY, 1e-8)) {
+            if (wr1.IsOnCurve(dl1e.StartX, dl1e.StartY, 1e-8)) {
+                if (wr2.IsOnCurve(dl1e.EndX, dl1e.EndY, 1e-8)) {
                     dl1 = dl1e;
                     return true;
                 }
@@ -754,13 +754,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 dA = dGetAngle(di1, filar);
                 if (dAskEP(dR0, dA, ref di1)) {
                     B.SetElement(di1.StartX, di1.StartY, di1.EndX, di1.EndY);
-                    B.M(dR0, dA);
+                    B.SetArc(dR0, dA);
                     return true;
                 }
             } else {
                 if (dAskEP(dR0, dA, ref di1)) {
                     bool bNix = B.SetElement(di1.StartX, di1.StartY, di1.EndX, di1.EndY);
-                    B.M(dR0, dA);
+                    B.SetArc(dR0, dA);
                     return true;
                 }
             }
@@ -802,13 +802,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 dA = dGetAngle(filar, di1);
                 if (dAskEP(dR0, dA, ref filar)) {
                     B.SetElement(filar.StartX, filar.StartY, filar.EndX, filar.EndY);
-                    B.M(dR0, dA);
+                    B.SetArc(dR0, dA);
                     return true;
                 }
             } else {
                 if (dAskEP(dR0, dA, ref filar)) {
                     bool bNix = B.SetElement(filar.StartX, filar.StartY, filar.EndX, filar.EndY);
-                    B.M(dR0, dA);
+                    B.SetArc(dR0, dA);
                     return true;
                 }
             }
@@ -823,7 +823,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             double dR = GetRadius(dA);         // Radius
             if (dAskEP(dR, dA, ref a)) {
                 bool l = B.SetElement(a.StartX, a.StartY, a.EndX, a.EndY);
-                B.M(dR, dA);
+                B.SetArc(dR, dA);
                 return true;
             }
             return false;
@@ -1016,10 +1016,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                         {
                             double dNextAngle = 0.0;
                             double dThisAngle = 0.0;
-                            if (!pArcElement.H((pArcElement.mStartX + pArcElement.GetElemLenght()), ref dNextAngle)) {
+                            if (!pArcElement.GetDirectionAt((pArcElement.mStartX + pArcElement.GetElemLenght()), ref dNextAngle)) {
                                 return false;
                             }
-                            if (!pNextLine.H(pNextLine.mStartX, ref dThisAngle)) {
+                            if (!pNextLine.GetDirectionAt(pNextLine.mStartX, ref dThisAngle)) {
                                 return false;
                             }
                             pDirVec1.x = Util.Cos(dNextAngle);
@@ -1036,10 +1036,10 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                         {
                             double dThisAngle = 0.0;
                             double dPrevAngle = 0.0;
-                            if (!pArcElement.H(pArcElement.mStartX, ref dThisAngle)) {
+                            if (!pArcElement.GetDirectionAt(pArcElement.mStartX, ref dThisAngle)) {
                                 return false;
                             }
-                            if (!pPrevLine.H((pPrevLine.mStartX + pPrevLine.GetElemLenght()), ref dPrevAngle)) {
+                            if (!pPrevLine.GetDirectionAt((pPrevLine.mStartX + pPrevLine.GetElemLenght()), ref dPrevAngle)) {
                                 return false;
                             }
                             pDirVec1.x = Util.Cos(dThisAngle);
@@ -1091,7 +1091,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
             try {
                 if (!IsArc(A)) { return true; }
                 if (!IsArc(B)) { return true; }
-                return (Util.Abs(elements[A].P() + elements[B].P()) < 1e-8);
+                return (Util.Abs(elements[A].GetSignedRadius() + elements[B].GetSignedRadius()) < 1e-8);
             } catch {
                 return false;
             }
@@ -1149,7 +1149,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
 
         internal double dGetBahnLaenge(int iRows) {
             try {
-                return elements[iRows].T();
+                return elements[iRows].GetMiddleX();
             } catch {
                 return 0;
             }
@@ -1169,14 +1169,14 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 iRows = GetPointsXY(dStart, ref dpos);
                 if (iRows < 0) { return; }
                 double dRef = 0;
-                if (!elements[iRows].H(dStart, ref dRef)) {
+                if (!elements[iRows].GetDirectionAt(dStart, ref dRef)) {
                     iRows = -1;
                     return;
                 }
 
                 // The +90 side is used only when bTop is set and the element's P() is above
                 // Precision; every other case takes the -90 side.
-                if (bTop && elements[iRows].P() > Precision) {
+                if (bTop && elements[iRows].GetSignedRadius() > Precision) {
                     dRef = dRef + dMove * Math.PI / 180 + Math.PI * 0.5;
                 } else {
                     dRef = dRef + dMove * Math.PI / 180 - Math.PI * 0.5;
@@ -1205,7 +1205,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 Vector2 pEnd = new Vector2();
                 for (int i = 0; i < elements.Count; i++) {
                     CurveBaseEle ele = elements[i];
-                    if (ele.U(p1, p2, ref dPos, ref pCut, dDistTol)) {
+                    if (ele.FindLineIntersection(p1, p2, ref dPos, ref pCut, dDistTol)) {
                         dCutDist = p1.GetDistanceTo(pCut);
                         if (dCutDist < dMinCutDist) {
                             iRows = i;
@@ -1475,7 +1475,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath {
                 double dElePos = 0.0;
                 double dTol = DirectionPrecision;
                 for (int i = 0; i < elements.Count; i++) {
-                    if (elements[i].W(dX, dY, dTol, ref dElePos)) {
+                    if (elements[i].GetDistanceXY(dX, dY, dTol, ref dElePos)) {
                         dPos = dElePos;
                         return i;
                     }

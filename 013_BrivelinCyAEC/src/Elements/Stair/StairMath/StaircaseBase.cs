@@ -1106,7 +1106,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					}
 					if (lastElement < 2)
 					{
-						Vector3List elementPoints = curveBaseEle.K(parts);
+						Vector3List elementPoints = curveBaseEle.ProfileTo3D(parts);
 						if (i > 0 && elementPoints.Count > 0)
 						{
 							// The first point of every following piece repeats the last point
@@ -1121,8 +1121,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						double x = curveBaseEle.StartX + 0.5 * curveBaseEle.GetElemLenght();
 						Vector2List firstHalf = CurveBaseEle.ClippSpline(curveBaseEle.StartX, x, spline);
 						Vector2List secondHalf = CurveBaseEle.ClippSpline(x, curveBaseEle.EndX, spline);
-						startPoints.AddRange(curveBaseEle.K(firstHalf));
-						mainPoints.AddRange(curveBaseEle.K(secondHalf));
+						startPoints.AddRange(curveBaseEle.ProfileTo3D(firstHalf));
+						mainPoints.AddRange(curveBaseEle.ProfileTo3D(secondHalf));
 						continue;
 					}
 					if (i == lastElement)
@@ -1130,16 +1130,16 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						double x2 = curveBaseEle.StartX + 0.5 * curveBaseEle.GetElemLenght();
 						Vector2List firstHalf2 = CurveBaseEle.ClippSpline(curveBaseEle.StartX, x2, spline);
 						Vector2List secondHalf2 = CurveBaseEle.ClippSpline(x2, curveBaseEle.EndX, spline);
-						Vector3List halfPoints = curveBaseEle.K(firstHalf2);
+						Vector3List halfPoints = curveBaseEle.ProfileTo3D(firstHalf2);
 						if (halfPoints.Count > 0)
 						{
 							halfPoints.RemoveAt(0);
 						}
 						mainPoints.AddRange(halfPoints);
-						endPoints.AddRange(curveBaseEle.K(secondHalf2));
+						endPoints.AddRange(curveBaseEle.ProfileTo3D(secondHalf2));
 						continue;
 					}
-					Vector3List middlePoints = curveBaseEle.K(parts);
+					Vector3List middlePoints = curveBaseEle.ProfileTo3D(parts);
 					if (middlePoints.Count > 0)
 					{
 						middlePoints.RemoveAt(0);
