@@ -80,18 +80,18 @@ namespace A
 				this.mProps.HandrailLeft.WoodenHandrail = false;
 				if (this.mProps.HandrailLeft.Handrail)
 				{
-					solidCollList.AddRange(this.M(this.mProps.HandrailLeft, true, this.mProps.HandrailLeft.HandrailHeight));
+					solidCollList.AddRange(this.BuildRail(this.mProps.HandrailLeft, true, this.mProps.HandrailLeft.HandrailHeight));
 				}
 				if (this.mProps.HandrailLeft.Foodrail)
 				{
-					solidCollList.AddRange(this.M(this.mProps.HandrailLeft, false, this.mProps.HandrailLeft.FoodrailHeight));
+					solidCollList.AddRange(this.BuildRail(this.mProps.HandrailLeft, false, this.mProps.HandrailLeft.FoodrailHeight));
 				}
-				Brivelin.CySolid.Collections.SolidCollList solidCollList2 = this.P(this.mProps.HandrailLeft);
+				Brivelin.CySolid.Collections.SolidCollList solidCollList2 = this.BuildStaves(this.mProps.HandrailLeft);
 				if (solidCollList2.Count > 0)
 				{
 					solidCollList.AddRange(solidCollList2);
 				}
-				Brivelin.CySolid.Collections.SolidCollList solidCollList3 = this.M(this.mProps.HandrailLeft);
+				Brivelin.CySolid.Collections.SolidCollList solidCollList3 = this.BuildNewels(this.mProps.HandrailLeft);
 				if (solidCollList3.Count > 0)
 				{
 					solidCollList.AddRange(solidCollList3);
@@ -103,18 +103,18 @@ namespace A
 				this.mProps.HandrailRight.WoodenHandrail = false;
 				if (this.mProps.HandrailRight.Handrail)
 				{
-					solidCollList.AddRange(this.M(this.mProps.HandrailRight, true, this.mProps.HandrailRight.HandrailHeight));
+					solidCollList.AddRange(this.BuildRail(this.mProps.HandrailRight, true, this.mProps.HandrailRight.HandrailHeight));
 				}
 				if (this.mProps.HandrailRight.Foodrail)
 				{
-					solidCollList.AddRange(this.M(this.mProps.HandrailRight, false, this.mProps.HandrailRight.FoodrailHeight));
+					solidCollList.AddRange(this.BuildRail(this.mProps.HandrailRight, false, this.mProps.HandrailRight.FoodrailHeight));
 				}
-				Brivelin.CySolid.Collections.SolidCollList solidCollList4 = this.P(this.mProps.HandrailRight);
+				Brivelin.CySolid.Collections.SolidCollList solidCollList4 = this.BuildStaves(this.mProps.HandrailRight);
 				if (solidCollList4.Count > 0)
 				{
 					solidCollList.AddRange(solidCollList4);
 				}
-				Brivelin.CySolid.Collections.SolidCollList solidCollList5 = this.M(this.mProps.HandrailRight);
+				Brivelin.CySolid.Collections.SolidCollList solidCollList5 = this.BuildNewels(this.mProps.HandrailRight);
 				if (solidCollList5.Count > 0)
 				{
 					solidCollList.AddRange(solidCollList5);

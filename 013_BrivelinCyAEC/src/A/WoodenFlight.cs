@@ -107,7 +107,7 @@ namespace A
             double dOffset = 0-mProps.DistanceStepToStringboard;
             Vector2List m_Module2D = m_KurveIn2D.CreateSpline(dOffset, true);
             Vector3List module3D = new Vector3List();
-            Poly2 hQuerschnitt = StaircaseBase.M(mProps.StringboardThickness / 2, mProps.FlightpanelThickness / 2, 0);
+            Poly2 hQuerschnitt = StaircaseBase.CreateCrossSection(mProps.StringboardThickness / 2, mProps.FlightpanelThickness / 2, 0);
             foreach (CurveBaseEle ele in m_KurveIn2D.Elements) {
                Vector2List HL = ele.CreateRailSplineParts(m_Module2D);
                if (HL != null) {
@@ -350,16 +350,16 @@ namespace A
                mProps.HandrailLeft.Foodrail = false;
                mProps.HandrailLeft.WoodenHandrail = true;
                if (mProps.HandrailLeft.Handrail) {
-                  sl.AddRange(M(mProps.HandrailLeft, true, mProps.HandrailLeft.HandrailHeight));
+                  sl.AddRange(BuildRail(mProps.HandrailLeft, true, mProps.HandrailLeft.HandrailHeight));
                }
                if (mProps.HandrailLeft.Foodrail) {
-                  sl.AddRange(M(mProps.HandrailLeft, false, mProps.HandrailLeft.FoodrailHeight));
+                  sl.AddRange(BuildRail(mProps.HandrailLeft, false, mProps.HandrailLeft.FoodrailHeight));
                }
-               SolidCollList haelter = base.P(mProps.HandrailLeft);
+               SolidCollList haelter = base.BuildStaves(mProps.HandrailLeft);
                if (haelter.Count > 0) {
                   sl.AddRange(haelter);
                }
-               SolidCollList seile = base.M(mProps.HandrailLeft);
+               SolidCollList seile = base.BuildNewels(mProps.HandrailLeft);
                if (seile.Count > 0) {
                   sl.AddRange(seile);
                }
@@ -368,16 +368,16 @@ namespace A
                mProps.HandrailRight.Foodrail = false;
                mProps.HandrailRight.WoodenHandrail = true;
                if (mProps.HandrailRight.Handrail) {
-                  sl.AddRange(M(mProps.HandrailRight, true, mProps.HandrailRight.HandrailHeight));
+                  sl.AddRange(BuildRail(mProps.HandrailRight, true, mProps.HandrailRight.HandrailHeight));
                }
                if (mProps.HandrailRight.Foodrail) {
-                  sl.AddRange(M(mProps.HandrailRight, false, mProps.HandrailRight.FoodrailHeight));
+                  sl.AddRange(BuildRail(mProps.HandrailRight, false, mProps.HandrailRight.FoodrailHeight));
                }
-               SolidCollList haelter = base.P(mProps.HandrailRight);
+               SolidCollList haelter = base.BuildStaves(mProps.HandrailRight);
                if (haelter.Count > 0) {
                   sl.AddRange(haelter);
                }
-               SolidCollList seile = base.M(mProps.HandrailRight);
+               SolidCollList seile = base.BuildNewels(mProps.HandrailRight);
                if (seile.Count > 0) {
                   sl.AddRange(seile);
                }

@@ -221,7 +221,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						double z			= arc.mLevelZ;
 						pppp.Add(new Vector2(lpStart,z));
 						pppp.Add(new Vector2(lpEnd,z));
-						SolidCollList sc3 = M(true,this.mProps.HandrailLeft,borderLeft,pppp);
+						SolidCollList sc3 = PlaceStaves(true,this.mProps.HandrailLeft,borderLeft,pppp);
 						sc.AddRange(sc3);
 					}
 
@@ -251,7 +251,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 						double z			= arc.mLevelZ;
 						pppp.Add(new Vector2(rpStart,z));
 						pppp.Add(new Vector2(rpEnd,z));
-						SolidCollList sc3 = M(false,this.mProps.HandrailRight,borderRight,pppp);
+						SolidCollList sc3 = PlaceStaves(false,this.mProps.HandrailRight,borderRight,pppp);
 						sc.AddRange(sc3);
 					}
 				}
@@ -655,7 +655,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					// Treppe berechnen und ggf. Randprojektion durchfuehren.
 					if (tos.CreateCurves(true,true))
 					{
-						tos.P();
+						tos.DistributeSteps();
 						if (!tos.ProjectingTheDisorationEdgesToTheBorder())
 							return false;
 					}

@@ -66,7 +66,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		internal double mBorderDistanceLeft;
 
 		/// <summary>
-		/// Upper bound in metres for a short walking-line element that P may merge into a
+		/// Upper bound in metres for a short walking-line element that DistributeSteps may merge into a
 		/// neighbouring group. The bound actually used is the smaller of this and 1.25 × Going.
 		/// </summary>
 		private double mMaxShortGoing = 0.5;
@@ -184,7 +184,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				// yields infinity.
 				mProps.Going = CurveWalkingLine.Lenght / (double)(mProps.StairSteps - 1);
 			}
-			if (!P())
+			if (!DistributeSteps())
 			{
 				return false;
 			}
@@ -207,7 +207,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// curves are rebuilt. Otherwise the polygon is left as is and, only if the dialog data
 		/// changed, a warning is shown.
 		/// </summary>
-		internal bool M()
+		internal bool ReconcileStairLength()
 		{
 			try
 			{
@@ -329,7 +329,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// walking-line elements into winding zones and balances them. It returns false after
 		/// logging if any curve is missing or fails to take the step distribution.
 		/// </summary>
-		internal bool P()
+		internal bool DistributeSteps()
 		{
 			try
 			{
@@ -584,7 +584,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// y is height. The rail curve sits half the handrail width outside the chosen border with
 		/// a 0.1 m corner radius.
 		/// </summary>
-		internal SolidCollList M(HandrailProperties handrail)
+		internal SolidCollList BuildNewels(HandrailProperties handrail)
 		{
 			NcTree ncTree = new NcTree();
 			double newelThickness = handrail.NewelThickness;
@@ -738,7 +738,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// Builds the staves for the given handrail, which must be either HandrailLeft or
 		/// HandrailRight; any other instance throws.
 		/// </summary>
-		internal SolidCollList P(HandrailProperties handrail)
+		internal SolidCollList BuildStaves(HandrailProperties handrail)
 		{
 			bool isLeft = false;
 			if (handrail.Equals(mProps.HandrailLeft))
@@ -760,7 +760,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			mWinderDistributor.ProjectSteps(true, curveLeft, curveRight);
 			railCurve = (isLeft ? curveLeft : curveRight);
 			Vector2List spline = railCurve.CreateSpline(0.0, top: true);
-			return M(isLeft, handrail, railCurve, spline);
+			return PlaceStaves(isLeft, handrail, railCurve, spline);
 		}
 
 		/// <summary>
@@ -768,7 +768,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// end below the handrail. With a wooden handrail they start at the rail base, have the
 		/// full handrail height and get no bottom cut.
 		/// </summary>
-		internal SolidCollList M(bool isLeft, HandrailProperties handrail, StairCurve railCurve, Vector2List spline)
+		internal SolidCollList PlaceStaves(bool isLeft, HandrailProperties handrail, StairCurve railCurve, Vector2List spline)
 		{
 			NcTree ncTree = new NcTree();
 			double handrailHeight = handrail.HandrailHeight;
@@ -915,11 +915,11 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			size /= 2.0;
 			if (form != eNewelNStaves.Round)
 			{
-				poly = M(size.x, size.y, 0L);
+				poly = CreateCrossSection(size.x, size.y, 0L);
 			}
 			else
 			{
-				poly = M(size.x, size.y, 8L);
+				poly = CreateCrossSection(size.x, size.y, 8L);
 			}
 			poly.Closed = true;
 			return poly;
@@ -938,13 +938,13 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			case eRailform.None:
 				break;
 			case eRailform.Type02:
-				poly = M(size.x, size.y, 16L);
+				poly = CreateCrossSection(size.x, size.y, 16L);
 				break;
 			case eRailform.Type03:
 				poly = CreateRailProfileType03();
 				break;
 			default:
-				poly = M(size.x, size.y, 0L);
+				poly = CreateCrossSection(size.x, size.y, 0L);
 				break;
 			}
 			poly.Closed = true;
@@ -976,7 +976,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// straight sides joined by half circles whose radius is the smaller half size. It returns
 		/// null when either half size is below 1E-8.
 		/// </summary>
-		internal static Poly2 M(double halfWidth, double halfHeight, long segments)
+		internal static Poly2 CreateCrossSection(double halfWidth, double halfHeight, long segments)
 		{
 			Poly2 poly = new Poly2();
 			if (Util.Abs(halfWidth) < 1E-08)
@@ -1063,7 +1063,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// each split at their midpoint into separate start and end beams, so the end cuts act on
 		/// short pieces. Any failure is rethrown as one argument exception.
 		/// </summary>
-		internal SolidCollList M(HandrailProperties handrail, bool isHandrail, double zOffset)
+		internal SolidCollList BuildRail(HandrailProperties handrail, bool isHandrail, double zOffset)
 		{
 			try
 			{
@@ -1982,7 +1982,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// Side polygons of the stair along one border, one per curve element. Each step's involute
 		/// points are reset first and collected again.
 		/// </summary>
-		internal Poly3List M(bool withSplinePoints, A.StringerSideMode mode, Vector2List spline, StairCurve curve)
+		internal Poly3List GetSidePolygons(bool withSplinePoints, A.StringerSideMode mode, Vector2List spline, StairCurve curve)
 		{
 			spline = ExtendEnds(spline);
 			foreach (StepPoint stepPoint in curve.Stairs)
@@ -1992,7 +1992,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			Poly3List poly3List = new Poly3List();
 			foreach (CurveBaseEle curveBaseEle in curve.Elements)
 			{
-				Poly3 poly = M(withSplinePoints, mode, spline, curve, curveBaseEle);
+				Poly3 poly = GetSidePolygon(withSplinePoints, mode, spline, curve, curveBaseEle);
 				if (poly != null)
 				{
 					poly3List.Add(poly);
@@ -2030,7 +2030,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// involute run closed down or up to the cover level. It returns null when the element
 		/// cannot be placed or the polygon has fewer than three points.
 		/// </summary>
-		internal Poly3 M(bool withSplinePoints, A.StringerSideMode mode, Vector2List spline, StairCurve curve, CurveBaseEle element)
+		internal Poly3 GetSidePolygon(bool withSplinePoints, A.StringerSideMode mode, Vector2List spline, StairCurve curve, CurveBaseEle element)
 		{
 			try
 			{
@@ -2318,7 +2318,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 		/// Outlines keep only step-tagged points, flattened to the step height. It returns false if
 		/// no tread was produced.
 		/// </summary>
-		internal bool T(StairCurve left, StairCurve right, out Poly3List treads, out Poly3List outlines)
+		internal bool TryGetTreads(StairCurve left, StairCurve right, out Poly3List treads, out Poly3List outlines)
 		{
 			treads = new Poly3List();
 			outlines = new Poly3List();
@@ -2391,9 +2391,9 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 			}
 		}
 
-		internal Poly3List M(StairCurve left, StairCurve right)
+		internal Poly3List GetTreadSurfaces(StairCurve left, StairCurve right)
 		{
-			if (!T(left, right, out var treads, out var _))
+			if (!TryGetTreads(left, right, out var treads, out var _))
 			{
 				return null;
 			}
@@ -2453,8 +2453,8 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 				double splineOffset = offset;
 				Vector2List splineLeft = CurveBorderLeft.CreateSpline(splineOffset, top: false);
 				Vector2List splineRight = CurveBorderRight.CreateSpline(splineOffset, top: false);
-				Poly3List sidesLeft = M(false, A.StringerSideMode.M, splineLeft, CurveBorderLeft);
-				Poly3List sidesRight = M(false, A.StringerSideMode.M, splineRight, CurveBorderRight);
+				Poly3List sidesLeft = GetSidePolygons(false, A.StringerSideMode.M, splineLeft, CurveBorderLeft);
+				Poly3List sidesRight = GetSidePolygons(false, A.StringerSideMode.M, splineRight, CurveBorderRight);
 				faces.Add(CreateStartFace(sidesLeft, sidesRight, aboveStair, addHeight));
 				faces.Add(CreateEndFace(sidesLeft, sidesRight, aboveStair, addHeight));
 				foreach (Poly3 poly in sidesLeft)
@@ -2475,7 +2475,7 @@ namespace Brivelin.CyAEC.Elements.Stair.StairMath
 					}
 					faces.Add(poly2);
 				}
-				foreach (Poly3 poly3 in M(CurveBorderLeft, CurveBorderRight))
+				foreach (Poly3 poly3 in GetTreadSurfaces(CurveBorderLeft, CurveBorderRight))
 				{
 					if (!aboveStair)
 					{
