@@ -53,10 +53,10 @@ namespace Brivelin.CyAEC.Elements.Openings
 
         /// <summary>
         /// Constants:
-        /// - L: The fraction in meters used to build the profile.
+        /// - ProfileFraction: The fraction in meters used to build the profile.
         /// - CurrentDataVersion: The current data version.
         /// </summary>
-        private const double L = 0.003;
+        private const double ProfileFraction = 0.003;
         private const int CurrentDataVersion = 1;
 
         /// <summary>
@@ -447,7 +447,7 @@ namespace Brivelin.CyAEC.Elements.Openings
                         int ihii = prf.Points.Add(new Vector3(v));
 
                         // Next point
-                        v.x += (SillData.L / Util.Cos(alpha));
+                        v.x += (SillData.ProfileFraction / Util.Cos(alpha));
                         int icib = prf.Points.Add(new Vector3(v));
 
                         // Next point
