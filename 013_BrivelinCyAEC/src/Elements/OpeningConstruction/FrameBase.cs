@@ -58,7 +58,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 		/// <summary>
 		/// Capacity list container fitting
 		/// </summary>
-		private const int L = 1;
+		private const int ElementsCapacity = 1;
 
 		#endregion Fields
 
