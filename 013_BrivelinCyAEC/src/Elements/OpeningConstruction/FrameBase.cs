@@ -86,7 +86,7 @@ namespace Brivelin.CyAEC.Elements.OpeningConstruction
 			// gets serialized in place of the profile itself.
 			profileID = parent.Profiles.IndexOfReference(profile);
 			// The list starts with a capacity of one element.
-			elements = new BaseList<ElementBase>(1);
+			elements = new BaseList<ElementBase>(ElementsCapacity);
 		}
 
 		/// <summary>
