@@ -65,11 +65,11 @@ namespace Brivelin.CyAEC.Elements.Wall
                         IntersectionLocation intersectionLocation2 = GetWallIntersectionLocation(baseWall, wall);
                         foreach (IntersectionWall intersectionWall in baseWall.intersectedWalls)
                         {
-                            if (intersectionWall.WallGuid != ((BaseObject)wall).ObjectGuid)
+                            if (intersectionWall.WallGuid != wall.ObjectGuid)
                             {
                                 if (intersectionWall.Location == intersectionLocation2)
                                 {
-                                    Elements.BaseWall baseWall2 = ((BaseObject)wall).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
+                                    Elements.BaseWall baseWall2 = wall.Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
                                     if (GetWallIntersectionLocation(baseWall2, wall) == IntersectionLocation.Between)
                                     {
                                         AddToWallList(baseWall, baseObjectCollList2);
@@ -365,7 +365,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
                 if (intersectionWall.Location == IntersectionLocation.Between)
                 {
-                    baseWall2 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
+                    baseWall2 = baseWall.Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
                     if (null != baseWall2)
                     {
                         // if baseWall is between baseWall2 
@@ -374,13 +374,13 @@ namespace Brivelin.CyAEC.Elements.Wall
                         {
                             foreach (IntersectionWall intersectionWall2 in baseWall2.intersectedWalls)
                             {
-                                if (intersectionWall2.WallGuid != ((BaseObject)baseWall).ObjectGuid)
+                                if (intersectionWall2.WallGuid != baseWall.ObjectGuid)
                                 {
                                     // if baseWall2 overlaps with baseWall again then something wrong!
                                     if (baseWall.intersectedWalls.Contains(intersectionWall2))
                                     {
                                         ///////////////////////
-                                        Elements.BaseWall baseWall3 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid(intersectionWall2.WallGuid) as Elements.BaseWall;
+                                        Elements.BaseWall baseWall3 = baseWall.Document.FindBaseObjectByGuid(intersectionWall2.WallGuid) as Elements.BaseWall;
                                         if (null != baseWall3)
                                         {
                                             // if before between
@@ -438,7 +438,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
             if (1 == arrayList.Count)
             {
-                Elements.BaseWall baseWall2 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid((arrayList[0] as IntersectionWall).WallGuid) as Elements.BaseWall;
+                Elements.BaseWall baseWall2 = baseWall.Document.FindBaseObjectByGuid((arrayList[0] as IntersectionWall).WallGuid) as Elements.BaseWall;
 
                 // Walls with the same segments, or a link whose wall is gone, need no trimming.
                 if (null == baseWall2 || AreFixedToEachOther(baseWall, baseWall2))
@@ -471,7 +471,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             {
                 foreach (IntersectionWall intersectionWall in arrayList)
                 {
-                    Elements.BaseWall baseWall2 = ((BaseObject)baseWall).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
+                    Elements.BaseWall baseWall2 = baseWall.Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
 
                     // Partners without segments on either outer side cannot be trimmed, so they
                     // are left out of the group.
@@ -619,7 +619,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 return;
 
             // Gets the current story
-            CyAEC.Model.BStory story = AECManager.GetStoryFromFoil(((BaseObject)w).Document, foil);
+            CyAEC.Model.BStory story = AECManager.GetStoryFromFoil(w.Document, foil);
 
             // Walls that need intersected
             CyCore.Collections.BaseObjectCollList baseObjectCollList = GetTouchingWalls(w, foil, story, breakNewWall);
@@ -681,7 +681,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                 foreach (IntersectionWall intersectionWall in w.intersectedWalls)
                 {
-                    Elements.BaseWall baseWall = ((BaseObject)w).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
+                    Elements.BaseWall baseWall = w.Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
                     if (null != baseWall)
                     {
                         // if more weired lines, reset and call again
@@ -773,7 +773,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 return;
 
             // Gets the current story
-            CyAEC.Model.BStory story = AECManager.GetStoryFromFoil(((BaseObject)w).Document, foil);
+            CyAEC.Model.BStory story = AECManager.GetStoryFromFoil(w.Document, foil);
 
             // Walls that need intersected
             CyCore.Collections.BaseObjectCollList baseObjectCollList = GetTouchingWalls(w, foil, story, false);
@@ -855,7 +855,7 @@ namespace Brivelin.CyAEC.Elements.Wall
 
                 foreach (IntersectionWall intersectionWall in w.intersectedWalls)
                 {
-                    Elements.BaseWall baseWall = ((BaseObject)foil).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
+                    Elements.BaseWall baseWall = foil.Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
                     // The lookup may give null for a missing wall, but this loop does not check
                     // for it.
                     if (fromChange)
@@ -912,7 +912,7 @@ namespace Brivelin.CyAEC.Elements.Wall
             // need to clear the intersects before cloning
             foreach (IntersectionWall intersectionWall in w.intersectedWalls)
             {
-                Elements.BaseWall baseWall = ((BaseObject)foil).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
+                Elements.BaseWall baseWall = foil.Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as Elements.BaseWall;
                 if (null != baseWall)
                 {
                     if (!baseWall.HasFixedIntersection(w))

@@ -848,7 +848,7 @@ namespace Brivelin.CyAEC.Elements.Wall
                 {
                     if (intersectionWall.Location == location)
                     {
-                        BaseWall other = ((BaseObject)wall).Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as BaseWall;
+                        BaseWall other = wall.Document.FindBaseObjectByGuid(intersectionWall.WallGuid) as BaseWall;
                         if (!walls.Contains(other))
                         {
                             return true;
