@@ -88,7 +88,7 @@ namespace A
         public static bool TryOffsetSegment(WalkingLineSegment line, double offset, ref WalkingLineSegment result)
         {
             Line2 moved = null;
-            if (!TryOffsetLine((Line2)line, offset, ref moved))
+            if (!TryOffsetLine(line, offset, ref moved))
             {
                 return false;
             }
