@@ -14,7 +14,7 @@ namespace Brivelin.CyCore.Collections {
         [NotObfuscate]
         private sealed class Data {
             [NotObfuscate]
-            public const int any = 16;
+            public const int DefaultCapacity = 16;
 			#pragma warning disable 618
             [NotObfuscate]
             public Brivelin.CyCore.Measurement.BMeasureLine[] Items; 
@@ -47,7 +47,7 @@ namespace Brivelin.CyCore.Collections {
             {
                 // Growth doubles the capacity, or starts at 16 when the array is empty. A larger
                 // request wins: capacity 16 needing 40 becomes 40, while 16 needing 17 becomes 32.
-                int capacity = this.Items.Length == 0 ? any : this.Items.Length * 2;
+                int capacity = this.Items.Length == 0 ? DefaultCapacity : this.Items.Length * 2;
                 if(capacity < min) capacity = min;
                 SetCapacity(capacity);
             }

@@ -38,8 +38,8 @@ namespace Brivelin.CyCore.Collections
 		public TypeList()
 		{
 			_data = new Data();
-			// Default capacity is Data.aol, 16 slots, allocated up front.
-			_data.Items = new Type[Data.aol];
+			// Default capacity is Data.DefaultCapacity, 16 slots, allocated up front.
+			_data.Items = new Type[Data.DefaultCapacity];
 		}
 
 		/// <summary>
@@ -53,7 +53,7 @@ namespace Brivelin.CyCore.Collections
 
 			_data = new Data();
 			// A capacity of 0 is allowed here and gives an empty array; the first Add then grows
-			// it to aol via _IncreaseCapacity.
+			// it to DefaultCapacity via _IncreaseCapacity.
 			_data.Items = new Type[capacity];
 		}
 
@@ -106,7 +106,7 @@ namespace Brivelin.CyCore.Collections
 				if(value < _data.Count)
 					throw new ArgumentOutOfRangeException("value", value, "out of range");
 
-				// Setting 0 on an empty list resets the array to aol slots rather than to length
+				// Setting 0 on an empty list resets the array to DefaultCapacity slots rather than to length
 				// 0.
 				_data._SetCapacity(value);
 			}
@@ -673,7 +673,7 @@ namespace Brivelin.CyCore.Collections
 			/// <summary>
 			/// Minimum array occupation.
 			/// </summary>
-			public const Int32 aol = 16;
+			public const Int32 DefaultCapacity = 16;
 
 			/// <summary>
 			/// The actual items.
@@ -705,8 +705,8 @@ namespace Brivelin.CyCore.Collections
 			{
 				Count    = (Int32)info.GetValue("Count", typeof(Int32));
 				IsUnique = (Boolean)info.GetValue("IsUnique", typeof(Boolean));
-				// An empty list gets aol slots so the first Add does not need to grow right away.
-				Items    = new Type[Count == 0 ? aol : Count];
+				// An empty list gets DefaultCapacity slots so the first Add does not need to grow right away.
+				Items    = new Type[Count == 0 ? DefaultCapacity : Count];
 
 				for(Int32 i = 0; i < Count; ++i)
 				{
@@ -750,8 +750,8 @@ namespace Brivelin.CyCore.Collections
 			/// </summary>
 			public void _IncreaseCapacity(Int32 min)
 			{
-				// A zero-length array jumps to aol slots; otherwise capacity doubles.
-				Int32 c = Items.Length == 0 ? aol : Items.Length * 2;
+				// A zero-length array jumps to DefaultCapacity slots; otherwise capacity doubles.
+				Int32 c = Items.Length == 0 ? DefaultCapacity : Items.Length * 2;
 
 				//$ Almost never happens.
 				if(c < min)
@@ -766,14 +766,14 @@ namespace Brivelin.CyCore.Collections
 			/// </summary>
 			public void _SetCapacity(Int32 capacity)
 			{
-				// Capacity 0 is treated as "reset to aol" and skips copying, so it is reached only
+				// Capacity 0 is treated as "reset to DefaultCapacity" and skips copying, so it is reached only
 				// when Count is 0.
 				if(capacity == Items.Length)
 					return;
 
 				if(capacity == 0)
 				{
-					Items = new Type[aol];
+					Items = new Type[DefaultCapacity];
 					return;
 				}
 

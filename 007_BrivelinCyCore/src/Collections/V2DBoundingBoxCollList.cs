@@ -15,7 +15,7 @@ namespace Brivelin.CyCore.Collections
 		public V2DBoundingBoxCollList()
 		{
 			_data = new Data();
-			_data.Items = new Brivelin.CyCore.V2D.V2DBoundingBox[Data.aos];
+			_data.Items = new Brivelin.CyCore.V2D.V2DBoundingBox[Data.DefaultCapacity];
 		}
 		public V2DBoundingBoxCollList(int capacity)
 		{
@@ -525,7 +525,7 @@ namespace Brivelin.CyCore.Collections
 			//-------------------------------------------START-Obfuscation--------------
 			[NotObfuscate]
 			//------------------------------------------FINISH-Obfuscation--------------
-			public const int aos = 16;
+			public const int DefaultCapacity = 16;
 			//-------------------------------------------START-Obfuscation--------------
 			[NotObfuscate]
 			//------------------------------------------FINISH-Obfuscation--------------

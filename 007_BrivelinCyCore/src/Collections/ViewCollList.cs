@@ -26,7 +26,7 @@ namespace Brivelin.CyCore.Collections
             /// literal, so a change here must be made there too.
             /// </summary>
             [NineRays.Obfuscator.NotObfuscateAttribute]
-            public const Int32 aov = 16;
+            public const Int32 DefaultCapacity = 16;
 
             [NineRays.Obfuscator.NotObfuscateAttribute]
             public Brivelin.CyCore.IView[] Items;
@@ -318,7 +318,7 @@ namespace Brivelin.CyCore.Collections
         public ViewCollList()
             : this(new Data())
         {
-            _data.Items = new Brivelin.CyCore.IView[Data.aov];
+            _data.Items = new Brivelin.CyCore.IView[Data.DefaultCapacity];
         }
         /// <summary>
         /// Initializes a new instance that is empty and has the specified initial capacity.

@@ -18,7 +18,7 @@ namespace Brivelin.CyCore.Tools.MultiSelection
 		private sealed class Data
 		{
 			[NineRays.Obfuscator.NotObfuscateAttribute]
-			public const int ann = 16;
+			public const int DefaultCapacity = 16;
 		
 			[NineRays.Obfuscator.NotObfuscateAttribute]
 			public MultiSelectionModification[] Items;
