@@ -35,9 +35,9 @@ namespace Brivelin.CyCore.Collections
 		public SnapDataList()
 		{
 			this._data = new Data();
-			// The default list starts with Data.aoc (16) free slots, so the first 16 additions
+			// The default list starts with Data.DefaultCapacity (16) free slots, so the first 16 additions
 			// never reallocate.
-			this._data.Items = new SnapData[Data.aoc];
+			this._data.Items = new SnapData[Data.DefaultCapacity];
 		}
 
 		/// <summary>
@@ -823,7 +823,7 @@ namespace Brivelin.CyCore.Collections
 		private sealed class Data
 		{
 			[NotObfuscate]
-			public	const	int aoc=16;
+			public	const	int DefaultCapacity=16;
 			[NotObfuscate]
 			public	SnapData[] Items;
 			[NotObfuscate]
@@ -883,11 +883,11 @@ namespace Brivelin.CyCore.Collections
 				if(value==this.Items.Length)
 					return;
 
-				// A requested capacity of zero gives Data.aoc slots, not an empty array. Count is
+				// A requested capacity of zero gives Data.DefaultCapacity slots, not an empty array. Count is
 				// zero on every path that reaches this.
 				if(value==0)
 				{
-					this.Items	= new SnapData[aoc];
+					this.Items	= new SnapData[DefaultCapacity];
 					return;
 				}
 
