@@ -36,7 +36,7 @@ namespace Brivelin.CyMath.Collections
   PathElementList()
   {
    this._data = new Data();
-   this._data.Items = new PathElement[Data.N];
+   this._data.Items = new PathElement[Data.DefaultCapacity];
   }
 
   public
@@ -55,7 +55,7 @@ namespace Brivelin.CyMath.Collections
     throw new BaseArgumentNullException(W.L(8036));
    this._data = new Data();
    // Starts with exactly as many slots as the source has elements. When the source is empty, the
-   // array has length zero and the first Add grows it to N.
+   // array has length zero and the first Add grows it to DefaultCapacity.
    this._data.Items = new PathElement[collection.Count];
    this.AddRange(collection._data.Items, collection.Count);
   }
@@ -529,7 +529,7 @@ namespace Brivelin.CyMath.Collections
    [NotObfuscate] public int Count;
 
    [NotObfuscate] public bool IsUnique;
-   public const int N = 16; // Default Items.Length for any new created list.
+   public const int DefaultCapacity = 16; // Default Items.Length for any new created list.
 
    #endregion
 
@@ -566,10 +566,10 @@ namespace Brivelin.CyMath.Collections
    public void
    EnsureCapacity(int min)
    {
-    // Growth doubles the current length, or starts at N from an empty array, and grows further
+    // Growth doubles the current length, or starts at DefaultCapacity from an empty array, and grows further
     // only if min needs more. From length 16, EnsureCapacity(17) gives 32, and EnsureCapacity(40)
     // gives 40.
-    int capacity = this.Items.Length == 0 ? N : this.Items.Length * 2;
+    int capacity = this.Items.Length == 0 ? DefaultCapacity : this.Items.Length * 2;
       if (capacity < min) capacity = min;
     this.SetCapacity(capacity);
    }
@@ -581,7 +581,7 @@ namespace Brivelin.CyMath.Collections
      return;
     if (value == 0)
     {
-     this.Items = new PathElement[N];
+     this.Items = new PathElement[DefaultCapacity];
      return;
     }
     PathElement[] items = new PathElement[value];
