@@ -21,8 +21,8 @@ namespace Brivelin.CyCore.Collections
 		/// <summary>
 		/// Used only by ReadOnlyCollList to share an existing Data instead of allocating a new one.
 		/// </summary>
-		private ViewMapCollList(Data L) {
-			_data = L;
+		private ViewMapCollList(Data data) {
+			_data = data;
 		}
 
 		public ViewMapCollList() {
@@ -401,26 +401,26 @@ namespace Brivelin.CyCore.Collections
 			_data.SetDim(_data.Count);
 		}
 		
-		private void AddRange(IViewMap[] L, int M) {
-			if (M == 0)
+		private void AddRange(IViewMap[] items, int count) {
+			if (count == 0)
 				return;
 
 			// Each incoming item is checked against the items already in the list and against
 			// the incoming items before it, and the whole range is checked before anything is
 			// added.
 			if (_data.IsUnique)
-				for (int i = 0; i < M; i++) {
-					CheckUnique(L[i]);
+				for (int i = 0; i < count; i++) {
+					CheckUnique(items[i]);
 					for (int j = 0; j < i; j++)
-						if (L[i] == null ? L[j] == null : L[i].Equals(L[j]))
+						if (items[i] == null ? items[j] == null : items[i].Equals(items[j]))
 							throw new NotSupportedException();
 				}
 
-			if (_data.Count + M > _data.Items.Length)
-				_data.IncDim(_data.Count + M);
+			if (_data.Count + count > _data.Items.Length)
+				_data.IncDim(_data.Count + count);
 
-			Array.Copy(L, 0, _data.Items, _data.Count, M);
-			_data.Count += M;
+			Array.Copy(items, 0, _data.Items, _data.Count, count);
+			_data.Count += count;
 		}
 		
 		private void CheckUnique() {
@@ -432,15 +432,15 @@ namespace Brivelin.CyCore.Collections
                     throw new InvalidOperationException(); 
 		}
 		
-		private void CheckUnique(IViewMap L) {
-			if (IndexOf(L) >= 0) 
+		private void CheckUnique(IViewMap viewMap) {
+			if (IndexOf(viewMap) >= 0) 
                 throw new NotSupportedException(); 
 		}
 		
-		private void CheckUnique(IViewMap L, int M) {
-			int n = IndexOf(L);
+		private void CheckUnique(IViewMap viewMap, int index) {
+			int n = IndexOf(viewMap);
 			if (n >= 0)
-				if (n != M) 
+				if (n != index) 
                     throw new NotSupportedException(); 
 		}
 		#endregion
@@ -466,47 +466,47 @@ namespace Brivelin.CyCore.Collections
 			/// Validates a CopyTo target: one-dimensional, a non-negative start, and room for Count
 			/// items from that start.
 			/// </summary>
-			public void CheckCopyTo(Array L, int M) {
-				if (L == null)
+			public void CheckCopyTo(Array array, int index) {
+				if (array == null)
 					throw new ArgumentNullException();
-				if (L.Rank > 1)
+				if (array.Rank > 1)
 					throw new ArgumentException();
 
-				if (M == 0 && Count == 0)
+				if (index == 0 && Count == 0)
 					return;
 
-				if (M < 0)
+				if (index < 0)
 					throw new ArgumentOutOfRangeException();
-				if (M >= L.Length)
+				if (index >= array.Length)
 					throw new ArgumentException();
-				if (Count > L.Length - M)
+				if (Count > array.Length - index)
 					throw new ArgumentException();
 			}
 			
 			/// <summary>
-			/// Grows to at least L: twice the current size, or DefaultCap if the array is empty,
-			/// whichever is larger than L.
+			/// Grows to at least minimum: twice the current size, or DefaultCap if the array is empty,
+			/// whichever is larger than minimum.
 			/// </summary>
-			public void IncDim(int L) {
+			public void IncDim(int minimum) {
 				int n = Items.Length == 0 ? DefaultCap : Items.Length * 2;
-				if (n < L)
-					n = L;
+				if (n < minimum)
+					n = minimum;
 				SetDim(n);
 			}
 			
-			public void SetDim(int L) {
-				if (L == Items.Length)
+			public void SetDim(int capacity) {
+				if (capacity == Items.Length)
 					return;
 				// Size 0 is replaced by DefaultCap so that later doubling in IncDim never gets
 				// stuck at zero.
-				if (L == 0) {
+				if (capacity == 0) {
 					Items = new IViewMap[DefaultCap];
 					return;
 				}
 
-				IViewMap[] nL = new IViewMap[L];
-				Array.Copy(Items, nL, Count);
-				Items = nL;
+				IViewMap[] newItems = new IViewMap[capacity];
+				Array.Copy(Items, newItems, Count);
+				Items = newItems;
 			}
 		}
 		
@@ -523,9 +523,9 @@ namespace Brivelin.CyCore.Collections
 
 			int _index;
 
-			internal Enumerator(Data L) {
-				_data = L;
-				_count = L.Count;
+			internal Enumerator(Data data) {
+				_data = data;
+				_count = data.Count;
 				_index = -1;
 			}
 			
@@ -560,7 +560,7 @@ namespace Brivelin.CyCore.Collections
 		/// NotSupportedException, while reads pass through to the shared state.
 		/// </summary>
 		private sealed class ReadOnlyCollList : ViewMapCollList {
-			public ReadOnlyCollList(Data L) : base(L) {
+			public ReadOnlyCollList(Data data) : base(data) {
 
 			}
 
