@@ -8,9 +8,9 @@ namespace Brivelin.CyCore.Collections
 		[NotObfuscate]
 		//------------------------------------------FINISH-Obfuscation--------------
 		private readonly Data _data;
-		private V2DBoundingBoxCollList(Data L)
+		private V2DBoundingBoxCollList(Data data)
 		{
-			_data = L;
+			_data = data;
 		}
 		public V2DBoundingBoxCollList()
 		{
@@ -599,10 +599,10 @@ namespace Brivelin.CyCore.Collections
 			private readonly Data _data;
 			private int _count;
 			private int _index;
-			internal Enumerator(Data L)
+			internal Enumerator(Data data)
 			{
-				_data = L;
-				_count = L.Count;
+				_data = data;
+				_count = data.Count;
 				_index = -1;
 			}
 			public Brivelin.CyCore.V2D.V2DBoundingBox Current
