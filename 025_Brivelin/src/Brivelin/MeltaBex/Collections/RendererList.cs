@@ -26,9 +26,9 @@ namespace Brivelin.MeltaBex.Collections
     /// <summary>
     /// Shares the given Data rather than copying it; ReadOnly relies on this.
     /// </summary>
-    private RendererList(Data L)
+    private RendererList(Data data)
     {
-      _data = L;
+      _data = data;
     }
 
     public RendererList()

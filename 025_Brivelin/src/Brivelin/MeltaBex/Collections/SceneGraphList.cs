@@ -17,8 +17,8 @@ namespace Brivelin.MeltaBex.Collections {
         /// Used only by the read-only wrapper, which must share the given Data block instead of
         /// copying it.
         /// </summary>
-        private SceneGraphList(Data L) {
-            _data = L;
+        private SceneGraphList(Data data) {
+            _data = data;
         }
 
         public SceneGraphList() {
@@ -491,15 +491,15 @@ namespace Brivelin.MeltaBex.Collections {
             }
         }
 
-        private void ValidateAbsence(ISceneGraph L) {
-            if (IndexOf(L) >= 0) {
+        private void ValidateAbsence(ISceneGraph sceneGraph) {
+            if (IndexOf(sceneGraph) >= 0) {
                 throw new NotSupportedException(A.LN.L(244279));
             }
         }
 
-        private void ValidateAbsence(ISceneGraph L, int M) {
-            int index = IndexOf(L);
-            if ((index >= 0) && (index != M)) {
+        private void ValidateAbsence(ISceneGraph sceneGraph, int allowedIndex) {
+            int index = IndexOf(sceneGraph);
+            if ((index >= 0) && (index != allowedIndex)) {
                 throw new NotSupportedException(A.LN.L(244279));
             }
         }
@@ -621,7 +621,7 @@ namespace Brivelin.MeltaBex.Collections {
         /// while refusing every change of its own.
         /// </summary>
         private sealed class ReadOnlySceneGraphList : SceneGraphList {
-            public ReadOnlySceneGraphList(Data L) : base(L) {
+            public ReadOnlySceneGraphList(Data data) : base(data) {
             }
 
             public override int Capacity {
