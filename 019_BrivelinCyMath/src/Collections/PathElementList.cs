@@ -27,9 +27,9 @@ namespace Brivelin.CyMath.Collections
   /// Wraps existing storage without copying it. ReadOnly uses this so the view sees every later
   /// change made through the original list.
   /// </summary>
-  private PathElementList(Data L)
+  private PathElementList(Data data)
   {
-   this._data = L;
+   this._data = data;
   }
 
   public

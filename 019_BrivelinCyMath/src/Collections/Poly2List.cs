@@ -28,9 +28,9 @@ namespace Brivelin.CyMath.Collections
 		/// Used only by WrapData, so the wrapper shares an existing Data object instead of copying
 		/// it.
 		/// </summary>
-		private Poly2List(Data L)
+		private Poly2List(Data data)
 		{
-			this._data = L;
+			this._data = data;
 		}
 
 		/// <summary>

@@ -9,9 +9,9 @@ namespace Brivelin.CyMath.Collections
       /// <summary>
       /// This Constructor is used to create the Read Only version using the Data Class.
       /// </summary>
-      /// <param name="L">The protected Data Class to created the Read Only list from</param>
-      private Poly3ExList(Data L) {
-         _data = L;
+      /// <param name="data">The protected Data Class to created the Read Only list from</param>
+      private Poly3ExList(Data data) {
+         _data = data;
       }
 
       public Poly3ExList() {
@@ -777,9 +777,9 @@ namespace Brivelin.CyMath.Collections
          private Int32 _count;
          private Int32 _index;
 
-         internal Enumerator(Data L) {
-            _data = L;
-            _count = L.Count;
+         internal Enumerator(Data data) {
+            _data = data;
+            _count = data.Count;
             _index = -1;
          }
 
@@ -822,7 +822,7 @@ namespace Brivelin.CyMath.Collections
       /// </summary>
       private sealed class ReadOnlyPoly3ExList : Poly3ExList {
 
-         public ReadOnlyPoly3ExList(Data L) : base(L) { }
+         public ReadOnlyPoly3ExList(Data data) : base(data) { }
 
          public override Int32 Capacity {
             get {

@@ -19,9 +19,9 @@ public class Transform3DList : ITransform3DList
 /// Shares the given Data instead of copying it, so a list built this way sees every later change to
 /// the source list's storage, including its items, count and uniqueness flag.
 /// </summary>
-private Transform3DList( Data L )
+private Transform3DList( Data data )
 {
-_data = L ;
+_data = data ;
 }
 #endregion
 

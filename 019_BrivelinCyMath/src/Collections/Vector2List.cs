@@ -33,9 +33,9 @@ namespace Brivelin.CyMath.Collections
     /// Used by the read-only wrapper to share an existing Data instance instead of allocating a new
     /// one.
     /// </summary>
-    private Vector2List(Data L)
+    private Vector2List(Data data)
     {
-      this._data = L;
+      this._data = data;
     }
 
     /// <summary>
@@ -1405,8 +1405,8 @@ namespace Brivelin.CyMath.Collections
       /// Shares the wrapped list's Data instance, so changes made through the original list show up
       /// here; only this wrapper refuses writes.
       /// </summary>
-      public ReadOnlyVector2List(Data L)
-        : base(L)
+      public ReadOnlyVector2List(Data data)
+        : base(data)
       {
       }
 
@@ -1547,10 +1547,10 @@ namespace Brivelin.CyMath.Collections
       /// The count is captured at creation; any Add or Remove afterwards makes the next MoveNext
       /// throw.
       /// </summary>
-      internal Enumerator(Data L)
+      internal Enumerator(Data data)
       {
-        this._data = L;
-        this._count = L.Count;
+        this._data = data;
+        this._count = data.Count;
         this._index = -1;
       }
 
