@@ -30,9 +30,9 @@ namespace Brivelin.CyMath.Collections
         /// Wraps an existing Data without copying it. ReadOnly uses this so the wrapper and the
         /// source list share the same items, count and uniqueness flag.
         /// </summary>
-        private VertexPoly3List( Data L )
+        private VertexPoly3List( Data data )
         {
-            _data = L;
+            _data = data;
         }
 
         public VertexPoly3List()
@@ -241,9 +241,9 @@ namespace Brivelin.CyMath.Collections
             return _data.Count++;
         }
 
-        Int32 IList.Add( object L )
+        Int32 IList.Add( object value )
         {
-            return Add( (VertexPoly3)L );
+            return Add( (VertexPoly3)value );
         }
 
         public virtual void AddRange( VertexPoly3List collection )
@@ -320,9 +320,9 @@ namespace Brivelin.CyMath.Collections
             return IndexOf( value ) >= 0;
         }
 
-        Boolean IList.Contains( object L )
+        Boolean IList.Contains( object value )
         {
-            return Contains( (VertexPoly3)L );
+            return Contains( (VertexPoly3)value );
         }
 
         /// <summary>
@@ -356,12 +356,12 @@ namespace Brivelin.CyMath.Collections
             ( (ICollection)this ).CopyTo( array, arrayIndex );
         }
 
-        void ICollection.CopyTo( Array L, Int32 M )
+        void ICollection.CopyTo( Array array, Int32 index )
         {
             // An empty list copied at offset 0 passes even into an empty array. Any other case
             // needs the whole count to fit after the offset.
-            _data.VerifyDestination( L, M );
-            Array.Copy( _data.Items, 0, L, M, _data.Count );
+            _data.VerifyDestination( array, index );
+            Array.Copy( _data.Items, 0, array, index, _data.Count );
         }
 
         public IVertexPoly3Enumerator GetEnumerator()
@@ -405,9 +405,9 @@ namespace Brivelin.CyMath.Collections
             return -1;
         }
 
-        Int32 IList.IndexOf( object L )
+        Int32 IList.IndexOf( object value )
         {
-            return IndexOf( (VertexPoly3)L );
+            return IndexOf( (VertexPoly3)value );
         }
 
         public virtual void Insert( Int32 index, VertexPoly3 value )
@@ -440,9 +440,9 @@ namespace Brivelin.CyMath.Collections
             _data.Count++;
         }
 
-        void IList.Insert( Int32 L, Object M )
+        void IList.Insert( Int32 index, Object value )
         {
-            Insert( L, (VertexPoly3)M );
+            Insert( index, (VertexPoly3)value );
         }
 
         /// <summary>
@@ -471,9 +471,9 @@ namespace Brivelin.CyMath.Collections
             }
         }
 
-        void IList.Remove( Object L )
+        void IList.Remove( Object value )
         {
-            Remove( (VertexPoly3)L );
+            Remove( (VertexPoly3)value );
         }
 
         public virtual void RemoveAt( Int32 index )
@@ -701,29 +701,29 @@ namespace Brivelin.CyMath.Collections
 
             #region Methods
 
-            public void VerifyDestination( Array L, Int32 M )
+            public void VerifyDestination( Array array, Int32 destinationIndex )
             {
-                if( L == null )
+                if( array == null )
                 {
                     throw new BaseArgumentNullException( "array" );
                 }
-                if( L.Rank > 1 )
+                if( array.Rank > 1 )
                 {
                     throw new BaseArgumentException( Resources.Arg_RankMultiDimNotSupported, "array" );
                 }
-                if( M == 0 && Count == 0 )
+                if( destinationIndex == 0 && Count == 0 )
                 {
                     return;
                 }
-                if( M < 0 )
+                if( destinationIndex < 0 )
                 {
-                    throw new BaseArgumentOutOfRangeException( "destinationIndex", M, Resources.ArgumentOutOfRange_NeedNonNegNum );
+                    throw new BaseArgumentOutOfRangeException( "destinationIndex", destinationIndex, Resources.ArgumentOutOfRange_NeedNonNegNum );
                 }
-                if( M >= L.Length )
+                if( destinationIndex >= array.Length )
                 {
                     throw new BaseArgumentException( Resources.Argument_IndexOutOfArrayBounds, "destinationIndex" );    
                 }
-                if( Count > ( L.Length - M ) )
+                if( Count > ( array.Length - destinationIndex ) )
                 {
                     throw new BaseArgumentException( Resources.Arg_ArrayPlusOffTooSmall, "array" );
                 }
@@ -776,12 +776,12 @@ namespace Brivelin.CyMath.Collections
 
             #region Constructors
 
-            internal Enumerator( Data L )
+            internal Enumerator( Data data )
             {
-                _data = L;
+                _data = data;
                 // The count is captured at creation. MoveNext throws once the list's count no
                 // longer matches, but a same-count change such as a set or sort goes unnoticed.
-                _count = L.Count;
+                _count = data.Count;
             }
 
             #endregion Constructors
@@ -838,8 +838,8 @@ namespace Brivelin.CyMath.Collections
         /// </summary>
         private sealed class ReadOnlyCollection : VertexPoly3List
         {
-            public ReadOnlyCollection( Data L )
-                : base( L )
+            public ReadOnlyCollection( Data data )
+                : base( data )
             {
             }
 
