@@ -48,9 +48,9 @@ namespace Brivelin.CyGUI.Sketches
 		/// Used only by the ReadOnly wrapper. It adopts the given Data without copying, so later
 		/// changes to the source list show through the wrapper.
 		/// </summary>
-		private SketchItemList(Data L)
+		private SketchItemList(Data data)
 		{
-			_data = L;
+			_data = data;
 		}
 
 		public SketchItemList()
