@@ -17,13 +17,13 @@ namespace DraraLio.Fem2DHeat.Plot
         /// Only the three corners are given; the other 12 nodes are built by repeated midpoints, so
         /// each corner edge gets three inner points at quarter spacing.
         /// </summary>
-        private PlotTriangleElement16(HeatNode L, HeatNode M, HeatNode P) : base(15)
+        private PlotTriangleElement16(HeatNode corner1, HeatNode corner2, HeatNode corner3) : base(15)
         {
-            nodes[0] = L; nodes[1] = M; nodes[2] = P;
+            nodes[0] = corner1; nodes[1] = corner2; nodes[2] = corner3;
 
-            nodes[4] = L.CreateMiddel(M);
-            nodes[12] = M.CreateMiddel(P);
-            nodes[10] = P.CreateMiddel(L);
+            nodes[4] = corner1.CreateMiddel(corner2);
+            nodes[12] = corner2.CreateMiddel(corner3);
+            nodes[10] = corner3.CreateMiddel(corner1);
 
             // Quarter points on edge 0-1 need node 4, so the first midpoints must be made first.
             nodes[3] = nodes[0].CreateMiddel(nodes[4]);
@@ -212,14 +212,14 @@ namespace DraraLio.Fem2DHeat.Plot
             return PlotTriangleElement.FemTriangleElementCutInTempHight(this, tempHight, ref node1, ref node2);
         }
 
-        void InterPol(PlotManager pm, Point[] ptsall, int L, int M, int P)
+        void InterPol(PlotManager pm, Point[] ptsall, int index1, int index2, int index3)
         {
             int R, i;
             Point[] pts = new Point[3];
 
-            pts[0] = ptsall[L];
-            pts[1] = ptsall[M];
-            pts[2] = ptsall[P];
+            pts[0] = ptsall[index1];
+            pts[1] = ptsall[index2];
+            pts[2] = ptsall[index3];
             // R is twice the pixel area of the sub-triangle, made positive below.
             R = (pts[2].X - pts[0].X) * (pts[2].Y + pts[0].Y);
             for (i = 0; i < 2; i++)
@@ -232,14 +232,14 @@ namespace DraraLio.Fem2DHeat.Plot
             {
                 // Under 2, the sub-triangle is filled with the first node's colour alone, as a
                 // gradient cannot be built on it.
-                using (SolidBrush sBrush = new SolidBrush(Color.FromArgb(pm.TransparenceFactor, allColors[L])))
+                using (SolidBrush sBrush = new SolidBrush(Color.FromArgb(pm.TransparenceFactor, allColors[index1])))
                 pm.G.FillPolygon(sBrush, pts);
                 return;
             }
             Color[] cs = new Color[3];
-            cs[0] = allColors[L];
-            cs[1] = allColors[M];
-            cs[2] = allColors[P];
+            cs[0] = allColors[index1];
+            cs[1] = allColors[index2];
+            cs[2] = allColors[index3];
             using (GraphicsPath path = new GraphicsPath())
             {
                 path.AddPolygon(pts);
