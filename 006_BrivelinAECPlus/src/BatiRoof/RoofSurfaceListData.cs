@@ -248,22 +248,22 @@ namespace Brivelin.AECPlus.BatiRoof
         /// <summary>
         /// Net area: pieces of the surface inside the clip elements
         /// </summary>
-        /// <param name="L">Poly2List Clip Elements</param>
-        /// <param name="M">GarmeZoSurface Surface to resize</param>
+        /// <param name="clipElements">Poly2List Clip Elements</param>
+        /// <param name="surface">GarmeZoSurface Surface to resize</param>
         /// <returns>Poly3List surface pieces</returns>
-        internal Poly3List CalNettoSurface(Poly2List L, GarmeZoSurface M)
+        internal Poly3List CalNettoSurface(Poly2List clipElements, GarmeZoSurface surface)
         {
             try
             {
                 Poly3List surfacePieces = new Poly3List();
-                Matrix34 cmatrix = M.Crease.ComputeMatrix();
+                Matrix34 cmatrix = surface.Crease.ComputeMatrix();
 
                 // The plane is built from the crease frame: its origin and its local Z axis, which
                 // is not normalized here.
                 PlanePN plane = new PlanePN(cmatrix.Origin, cmatrix.MultNormalNotNormalize(new Vector3(0, 0, 1)));
-                Poly2 aPoly2Surface = GetPoly2FromPoly3(M);
+                Poly2 aPoly2Surface = GetPoly2FromPoly3(surface);
 
-                IPoly2Enumerator poly2Enum = ClipRoofPolygon(eAreaType.net, aPoly2Surface, L).GetEnumerator();
+                IPoly2Enumerator poly2Enum = ClipRoofPolygon(eAreaType.net, aPoly2Surface, clipElements).GetEnumerator();
                 while (poly2Enum.MoveNext())
                 {
                     Poly2 o3 = poly2Enum.Current;
@@ -275,14 +275,14 @@ namespace Brivelin.AECPlus.BatiRoof
                         // surface by a vertical projection, so the piece keeps the slope of the
                         // roof it came from.
                         Vector3 v = Vector3.PiercingVertialWidthPlane(new Vector3(aVector2), plane.Point, plane.Normal);
-                        piece.Points.Add(new GarmeZoEdge(v.x, v.y, v.z, new GarmeZoEdgeInfo(M)));
+                        piece.Points.Add(new GarmeZoEdge(v.x, v.y, v.z, new GarmeZoEdgeInfo(surface)));
                     }
 
                     // Add holes to S as Poly2
-                    if (M.Holes != null)
+                    if (surface.Holes != null)
                     {
                         Poly2List surfaceHoles = new Poly2List();
-                        foreach (GarmeZoSurface roofHole in M.Holes)
+                        foreach (GarmeZoSurface roofHole in surface.Holes)
                         {
                             Poly2 surfaceHole = GetPoly2FromPoly3(roofHole);
                             if ((surfaceHole != null) && (surfaceHole.Points.Count > 2))
@@ -312,7 +312,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 foreach (Vector2 v in poly2.Points)
                                 {
                                     Vector3 aVector3 = Vector3.PiercingVertialWidthPlane(new Vector3(v), plane.Point, plane.Normal);
-                                    newHole.Points.Add(new GarmeZoEdge(aVector3.x, aVector3.y, aVector3.z, new GarmeZoEdgeInfo(M)));
+                                    newHole.Points.Add(new GarmeZoEdge(aVector3.x, aVector3.y, aVector3.z, new GarmeZoEdgeInfo(surface)));
                                 }
                             }
                             // The tag on the first vertex holds the index of the hole in the
@@ -357,19 +357,19 @@ namespace Brivelin.AECPlus.BatiRoof
         /// <summary>
         /// Ideal area: pieces of the surface outside the clip elements
         /// </summary>
-        /// <param name="L">Poly2List Clip Elements</param>
-        /// <param name="M">GarmeZoSurface Surface to resize</param>
+        /// <param name="clipElements">Poly2List Clip Elements</param>
+        /// <param name="surface">GarmeZoSurface Surface to resize</param>
         /// <returns>Poly3List surface pieces</returns>
-        internal Poly3List CalIdealSurface(Poly2List L, GarmeZoSurface M)
+        internal Poly3List CalIdealSurface(Poly2List clipElements, GarmeZoSurface surface)
         {
             try
             {
                 Poly3List surfacePieces = new Poly3List();
-                Matrix34 cmatrix = M.Crease.ComputeMatrix();
+                Matrix34 cmatrix = surface.Crease.ComputeMatrix();
 
                 PlanePN plane = new PlanePN(cmatrix.Origin, cmatrix.MultNormalNotNormalize(new Vector3(0, 0, 1)));
-                Poly2 aPoly2Surface = GetPoly2FromPoly3(M);
-                IPoly2Enumerator poly2Enum = ClipRoofPolygon(eAreaType.ideal, aPoly2Surface, L).GetEnumerator();
+                Poly2 aPoly2Surface = GetPoly2FromPoly3(surface);
+                IPoly2Enumerator poly2Enum = ClipRoofPolygon(eAreaType.ideal, aPoly2Surface, clipElements).GetEnumerator();
 
                 while (poly2Enum.MoveNext())
                 {
@@ -379,14 +379,14 @@ namespace Brivelin.AECPlus.BatiRoof
                     foreach (Vector2 aVector2 in o3.Points)
                     {
                         Vector3 v = Vector3.PiercingVertialWidthPlane(new Vector3(aVector2), plane.Point, plane.Normal);
-                        piece.Points.Add(new GarmeZoEdge(v.x, v.y, v.z, new GarmeZoEdgeInfo(M)));
+                        piece.Points.Add(new GarmeZoEdge(v.x, v.y, v.z, new GarmeZoEdgeInfo(surface)));
                     }
 
                     // Add holes to S as Poly2
-                    if (M.Holes != null)
+                    if (surface.Holes != null)
                     {
                         Poly2List surfaceHoles = new Poly2List();
-                        foreach (GarmeZoSurface roofHole in M.Holes)
+                        foreach (GarmeZoSurface roofHole in surface.Holes)
                         {
                             Poly2 surfaceHole = GetPoly2FromPoly3(roofHole);
                             if ((surfaceHole != null) && (surfaceHole.Points.Count > 2))
@@ -412,7 +412,7 @@ namespace Brivelin.AECPlus.BatiRoof
                                 foreach (Vector2 v in poly2.Points)
                                 {
                                     Vector3 aVector3 = Vector3.PiercingVertialWidthPlane(new Vector3(v), plane.Point, plane.Normal);
-                                    newHole.Points.Add(new GarmeZoEdge(aVector3.x, aVector3.y, aVector3.z, new GarmeZoEdgeInfo(M)));
+                                    newHole.Points.Add(new GarmeZoEdge(aVector3.x, aVector3.y, aVector3.z, new GarmeZoEdgeInfo(surface)));
                                 }
                             }
                             // The index is stored on the first vertex, with the same rule and the
@@ -452,15 +452,15 @@ namespace Brivelin.AECPlus.BatiRoof
         /// <summary>
         /// Delete all items with less than 3 Edges inside a Poly3List
         /// </summary>
-        /// <param name="L">Poly3List</param>
-        internal static void RemoveShortPoly3sFromList(Poly3List L)
+        /// <param name="polygons">Poly3List</param>
+        internal static void RemoveShortPoly3sFromList(Poly3List polygons)
         {
-            if (L != null)
+            if (polygons != null)
             {
                 Poly3List clearIt = new Poly3List();
                 // Short polygons are collected first and removed afterwards, because removing
                 // while enumerating would invalidate the enumerator.
-                IPoly3Enumerator pEnum = (IPoly3Enumerator)L.GetEnumerator();
+                IPoly3Enumerator pEnum = (IPoly3Enumerator)polygons.GetEnumerator();
                 while (pEnum.MoveNext())
                 {
                     Poly3 p = pEnum.Current;
@@ -473,7 +473,7 @@ namespace Brivelin.AECPlus.BatiRoof
                 while (pEnum.MoveNext())
                 {
                     Poly3 i = pEnum.Current;
-                    L.Remove(i);
+                    polygons.Remove(i);
                 }
             }
         }
@@ -481,13 +481,13 @@ namespace Brivelin.AECPlus.BatiRoof
         /// <summary>
         /// Cast Poly3 (Z-Value = 0) to Poly2 
         /// </summary>
-        /// <param name="L">Poly3</param>
+        /// <param name="poly3">Poly3</param>
         /// <returns>Poly2</returns>
-        internal static Poly2 GetPoly2FromPoly3(Poly3 L)
+        internal static Poly2 GetPoly2FromPoly3(Poly3 poly3)
         {
             // Z is simply dropped, so this is a plan projection onto XY.
             Poly2 o4 = new Poly2();
-            foreach (Vector3 v in L.Points)
+            foreach (Vector3 v in poly3.Points)
             {
                 int add = o4.Points.Add(new Vector2(v.x, v.y));
             }
