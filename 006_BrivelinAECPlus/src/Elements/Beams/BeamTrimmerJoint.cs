@@ -352,8 +352,8 @@ namespace Brivelin.AECPlus.Elements.Beams
 		/// <summary>
 		/// Set the properties assiciated with the trimmer.
 		/// </summary>
-		/// <param name="L"></param>
-		internal void SetGeometricMutatedFlag( bool L )
+		/// <param name="mutated"></param>
+		internal void SetGeometricMutatedFlag( bool mutated )
 		{
 			try
 			{
@@ -412,19 +412,19 @@ namespace Brivelin.AECPlus.Elements.Beams
 							/// Based on the location type
 							if (ncAttr.mVal == "Rgt")
 							{
-								repProps.GeometricManuelTop = L;
+								repProps.GeometricManuelTop = mutated;
 							}
 							else if (ncAttr.mVal == "Btm")
 							{
-								repProps.GeometricManuelLft = L;
+								repProps.GeometricManuelLft = mutated;
 							}
 							else if (ncAttr.mVal == "Lft")
 							{
-								repProps.GeometricManuelRgt = L;
+								repProps.GeometricManuelRgt = mutated;
 							}
 							else if (ncAttr.mVal == "Top")
 							{
-								repProps.GeometricManuelBtm = L;
+								repProps.GeometricManuelBtm = mutated;
 							}
 						}
 					}
@@ -559,17 +559,17 @@ namespace Brivelin.AECPlus.Elements.Beams
 		/// <summary>
 		/// Add element
 		/// </summary>
-		/// <param name="L"></param>
-		internal void ADD_ASOC_REF_ELE(AECElement L)
+		/// <param name="element"></param>
+		internal void ADD_ASOC_REF_ELE(AECElement element)
 		{
 			try
 			{
 				// Removing first keeps a single reference to the element when it is added again.
-				if (this.HasReferenceTo(L) == true)
+				if (this.HasReferenceTo(element) == true)
 				{
-					this.RemoveReferenceTo(L);				
+					this.RemoveReferenceTo(element);				
 				}
-				this.AddReferenceTo(L);
+				this.AddReferenceTo(element);
 			}
 			catch (Exception e)
 			{
