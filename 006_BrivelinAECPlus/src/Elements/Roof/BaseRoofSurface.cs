@@ -450,20 +450,20 @@ V2DObjectBehaviorFlags.ObjIsCuttable | V2DObjectBehaviorFlags.ObjIsProjectable);
 				return false;
 			}
 		}
-		private static bool IsPointOnPoly(Vector2 L, Poly2 poly)
+		private static bool IsPointOnPoly(Vector2 point, Poly2 poly)
 		{
 			for (int i = 0; i < poly.Points.Count; ++i)
 			{
 				if (i == poly.Points.Count - 1)
 				{
-					if (L.OnLineSegment(poly.Points[i], poly.Points[0]))
+					if (point.OnLineSegment(poly.Points[i], poly.Points[0]))
 					{
 						return true;
 					}
 				}
 				else
 				{
-					if (L.OnLineSegment(poly.Points[i], poly.Points[i + 1]))
+					if (point.OnLineSegment(poly.Points[i], poly.Points[i + 1]))
 					{
 						return true;
 					}
@@ -471,24 +471,24 @@ V2DObjectBehaviorFlags.ObjIsCuttable | V2DObjectBehaviorFlags.ObjIsProjectable);
 			}
 			return false;
 		}
-		private static bool IsPolygonInPoly(Poly3 L, Poly3 M)
+		private static bool IsPolygonInPoly(Poly3 poly, Poly3 hole)
 		{
 			try
 			{
-				Poly2 P = new Poly2(L);
-				Poly2 T = new Poly2(M);
-				foreach (Vector2 H in T.Points)
+				Poly2 poly2 = new Poly2(poly);
+				Poly2 hole2 = new Poly2(hole);
+				foreach (Vector2 point in hole2.Points)
 				{
 					// A point on the boundary counts as outside, so holes sharing an edge with the
 					// outer polygon are rejected.
-					if (IsPointOnPoly(H, P))
+					if (IsPointOnPoly(point, poly2))
 					{
 						return false;
 					}
 				}
-				foreach (Vector2 H in T.Points)
+				foreach (Vector2 point in hole2.Points)
 				{
-					if (P.IsPointInside(H))
+					if (poly2.IsPointInside(point))
 					{
 						return true;
 					}
