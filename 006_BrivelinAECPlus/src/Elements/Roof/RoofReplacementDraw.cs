@@ -383,19 +383,19 @@ namespace Brivelin.AECPlus.Elements.Roof
         /// <summary>
         /// Schneidet die Surface auf dieser Isobaren Höhe, Holes berücksichtigt
         /// </summary>
-        /// <param name="L">Die GarmeZo Surface</param>
-        /// <param name="M">Die zu schneidende Lothöhe</param>
+        /// <param name="surface">Die GarmeZo Surface</param>
+        /// <param name="height">Die zu schneidende Lothöhe</param>
         /// <returns>Schnittlinien</returns>
-        private RayXYZArray GetIsoBaricLevel(GarmeZo.GarmeZoSurface L, double M)
+        private RayXYZArray GetIsoBaricLevel(GarmeZo.GarmeZoSurface surface, double height)
         {
             try
             {
-                Plane aPl = L.GetPolygonPlane();
-                PlanePN aFdp = new PlanePN(new Vector3(0.0, 0.0, M), Vector3.unitZ);
-                if (L.Rungs != null)
+                Plane aPl = surface.GetPolygonPlane();
+                PlanePN aFdp = new PlanePN(new Vector3(0.0, 0.0, height), Vector3.unitZ);
+                if (surface.Rungs != null)
                 {
                     RayXYZArray aRp = new RayXYZArray();
-                    IPoly3Enumerator aReIt = L.Rungs.GetEnumerator();
+                    IPoly3Enumerator aReIt = surface.Rungs.GetEnumerator();
                     while (aReIt.MoveNext())
                     {
                         GarmeZo.GarmeZoSurface aThis = aReIt.Current as GarmeZo.GarmeZoSurface;
@@ -413,8 +413,8 @@ namespace Brivelin.AECPlus.Elements.Roof
                 }
                 else
                 {
-                    PlanePN aInPl = new PlanePN(L.Points[0], aPl.Normal);
-                    RayXYZArray aXl = this.GetIsoBaricLevel(L, aInPl, aFdp);
+                    PlanePN aInPl = new PlanePN(surface.Points[0], aPl.Normal);
+                    RayXYZArray aXl = this.GetIsoBaricLevel(surface, aInPl, aFdp);
                     return aXl;
                 }
             }
@@ -427,15 +427,15 @@ namespace Brivelin.AECPlus.Elements.Roof
         /// <summary>
         /// Schneidet die Surface mit der Schnittgeraden beider Ebenen, Holes berücksichtigt
         /// </summary>
-        /// <param name="L">Die GarmeZo Surface</param>
-        /// <param name="M">Die Ebene der Surface</param>
-        /// <param name="P">Die Ebene der Isobaren Höhe</param>
+        /// <param name="surface">Die GarmeZo Surface</param>
+        /// <param name="surfacePlane">Die Ebene der Surface</param>
+        /// <param name="levelPlane">Die Ebene der Isobaren Höhe</param>
         /// <returns>Schnittlinien</returns>
-        private RayXYZArray GetIsoBaricLevel(GarmeZo.GarmeZoSurface L, PlanePN M, PlanePN P)
+        private RayXYZArray GetIsoBaricLevel(GarmeZo.GarmeZoSurface surface, PlanePN surfacePlane, PlanePN levelPlane)
         {
             try
             {
-                RayXYZ aIrp = RayXYZ.GetInterRay(M, P);
+                RayXYZ aIrp = RayXYZ.GetInterRay(surfacePlane, levelPlane);
                 if (aIrp == null)
                 {
                     return null;
@@ -443,7 +443,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 
                 RayXYZArray aXl = new RayXYZArray();
                 aXl.Add(aIrp);
-                return AxisClipping.ClippAxisList(aXl, L, L.Holes);
+                return AxisClipping.ClippAxisList(aXl, surface, surface.Holes);
             }
             catch
             {
@@ -471,7 +471,7 @@ namespace Brivelin.AECPlus.Elements.Roof
         /// <summary>
         /// Has no body, so calling it draws nothing.
         /// </summary>
-        internal void DrawRidgeDistances(ViewManSection L)
+        internal void DrawRidgeDistances(ViewManSection aVM)
         {
         }
 
