@@ -1206,38 +1206,38 @@ namespace Brivelin.AECPlus.BatiRoof
 		/// Recomputes and stores the purlin's support height from the roof line. A near-vertical
 		/// pitch returns 0 and leaves the purlin unchanged.
 		/// </summary>
-		public double GetSuppHeight(TemplatePurlin P)
+		public double GetSuppHeight(TemplatePurlin purlin)
 		{
 			if(Util.Abs(Util.Cos(Pitch)) < 0.00001)
 				return 0.0;
-			double T = P.SuppHeight;
+			double suppHeight = purlin.SuppHeight;
 			// Without a fixed eaves height, the height comes from the wall. With a fixed one, it
 			// comes from the eaves through overhang plus ground distance. ePurlin1 also drops by
 			// the purlin height.
 			if(!EavesHeightFix)
 			{
-				if(P.LocationType == ePurlinLocationType.eVertical)
+				if(purlin.LocationType == ePurlinLocationType.eVertical)
 				{
-					T = P.GroundDist * Util.Tan(Pitch) + GetHeightAboutWall() - GetVertWood(P.PlumbDis) - P.Size.y;
+					suppHeight = purlin.GroundDist * Util.Tan(Pitch) + GetHeightAboutWall() - GetVertWood(purlin.PlumbDis) - purlin.Size.y;
 				}
 				else
 				{
-					T = P.GroundDist * Util.Tan(Pitch) + LayerHeight - GetVertWood(P.PlumbDis);
+					suppHeight = purlin.GroundDist * Util.Tan(Pitch) + LayerHeight - GetVertWood(purlin.PlumbDis);
 				}
 			}
 			else
 			{
-				if(P.LocationType == ePurlinLocationType.eVertical)
+				if(purlin.LocationType == ePurlinLocationType.eVertical)
 				{
-					T = EavesHeight + (Overhang + P.GroundDist) * Util.Tan(Pitch) - GetVertWood(P.PlumbDis)- P.Size.y;
+					suppHeight = EavesHeight + (Overhang + purlin.GroundDist) * Util.Tan(Pitch) - GetVertWood(purlin.PlumbDis)- purlin.Size.y;
 				}
 				else
 				{
-					T = EavesHeight + (Overhang + P.GroundDist) * Util.Tan(Pitch) - GetVertWood(P.PlumbDis);
+					suppHeight = EavesHeight + (Overhang + purlin.GroundDist) * Util.Tan(Pitch) - GetVertWood(purlin.PlumbDis);
 				}
 			}
-			P.SuppHeight = T;
-			return T;
+			purlin.SuppHeight = suppHeight;
+			return suppHeight;
 		}
 
 		/// <summary>
