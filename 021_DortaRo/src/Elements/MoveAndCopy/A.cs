@@ -22,8 +22,8 @@ namespace DortaRo.Elements.MoveAndCopy
     /// </summary>
     class Cursor3dMoveCopy : Cursor3dUniversal
     {
-        public Cursor3dMoveCopy(Tool L)
-            : base(L)
+        public Cursor3dMoveCopy(Tool tool)
+            : base(tool)
         {
         }
 
@@ -225,8 +225,8 @@ namespace DortaRo.Elements.MoveAndCopy
     /// </summary>
     class Cursor3dRotateAxis : Cursor3dMoveCopy
     {
-        public Cursor3dRotateAxis(Tool L)
-            : base(L)
+        public Cursor3dRotateAxis(Tool tool)
+            : base(tool)
         {
         }
 
@@ -356,8 +356,8 @@ namespace DortaRo.Elements.MoveAndCopy
     /// </summary>
     class Cursor3dRotatePlane : Cursor3dMoveCopy
     {
-        public Cursor3dRotatePlane(Tool L)
-            : base(L)
+        public Cursor3dRotatePlane(Tool tool)
+            : base(tool)
         {
         }
 
