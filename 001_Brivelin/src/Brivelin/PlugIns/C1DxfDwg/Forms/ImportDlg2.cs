@@ -120,32 +120,32 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
         }
 
         /// <summary>
-        /// Outputs H, the world-space size of the view's normal client area times M, and U, the
-        /// factor fitting a P-by-T drawing with 20% margin. Example: H.x 120, P 200 gives
-        /// 120/(200*1.2) = 0.5. U stays 1.0 on failure.
+        /// Outputs viewSize, the world-space size of the view's normal client area times scale, and scaleFactor, the
+        /// factor fitting a width-by-height drawing with 20% margin. Example: viewSize.x 120, width 200 gives
+        /// 120/(200*1.2) = 0.5. scaleFactor stays 1.0 on failure.
         /// </summary>
-        internal static void ComputeViewSize(IView L, double M, double P, double T, out Vector3 H, out double U)
+        internal static void ComputeViewSize(IView view, double scale, double width, double height, out Vector3 viewSize, out double scaleFactor)
         {
-            U = 1.0;
-            H = new Vector3();
+            scaleFactor = 1.0;
+            viewSize = new Vector3();
             try
             {
-                int normalWidth = L.FormProps.FormProps.NormalWidth;
-                int normalHeight = L.FormProps.FormProps.NormalHeight;
-                Vector3 vector = L.ViewMap.View.ViewMap.DCtoWC(new Point(0, 0));
-                Vector3 vector2 = L.ViewMap.View.ViewMap.DCtoWC(new Point(normalWidth, normalHeight));
-                H = vector2 - vector;
-                H = H * M;
-                double val = System.Math.Abs(P);
-                double val2 = System.Math.Abs(T);
-                double val3 = System.Math.Abs(H.x / (val * 1.2));
-                double val4 = System.Math.Abs(H.y / (val2 * 1.2));
-                U = System.Math.Min(val3, val4);
+                int normalWidth = view.FormProps.FormProps.NormalWidth;
+                int normalHeight = view.FormProps.FormProps.NormalHeight;
+                Vector3 vector = view.ViewMap.View.ViewMap.DCtoWC(new Point(0, 0));
+                Vector3 vector2 = view.ViewMap.View.ViewMap.DCtoWC(new Point(normalWidth, normalHeight));
+                viewSize = vector2 - vector;
+                viewSize = viewSize * scale;
+                double val = System.Math.Abs(width);
+                double val2 = System.Math.Abs(height);
+                double val3 = System.Math.Abs(viewSize.x / (val * 1.2));
+                double val4 = System.Math.Abs(viewSize.y / (val2 * 1.2));
+                scaleFactor = System.Math.Min(val3, val4);
                 // Results at or near 1 are snapped to exactly 1, so a drawing that already fits is
                 // never enlarged.
-                if (U > 0.9999)
+                if (scaleFactor > 0.9999)
                 {
-                    U = 1.0;
+                    scaleFactor = 1.0;
                 }
             }
             catch (Exception ex)
