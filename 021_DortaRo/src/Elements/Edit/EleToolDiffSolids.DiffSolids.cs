@@ -6,18 +6,18 @@ namespace DortaRo.Elements.Edit
 	public partial class EleToolDiffSolids
 	{
 		/// <summary>
-		/// Cuts the elements of the second selection (M) out of those of the first (L): each
-		/// element of L lists the others by GUID, references them (so their changes rebuild it) and
+		/// Cuts the elements of the second selection (diffObjectList) out of those of the first (objectList): each
+		/// element of objectList lists the others by GUID, references them (so their changes rebuild it) and
 		/// rebuilds its solids, whose construction subtracts the listed elements.
 		/// </summary>
 		void DiffSolids()
 		{
-			foreach (BaseObject obj in this.L)
+			foreach (BaseObject obj in this.objectList)
 			{
 				NcElement element = obj as NcElement;
 				if (element == null)
 					continue;
-				foreach (BaseObject cutObj in this.M)
+				foreach (BaseObject cutObj in this.diffObjectList)
 				{
 					AECElement cut = cutObj as AECElement;
 					if (cut == null || cut == element)

@@ -23,8 +23,8 @@ namespace DortaRo.Elements.Edit
 	{
 		public string statusText = Constants._EditBeams_Msg_SelectElementsToCut;
 
-		BaseObjectCollList L=new BaseObjectCollList();
-		BaseObjectCollList M=new BaseObjectCollList();
+		BaseObjectCollList objectList=new BaseObjectCollList();
+		BaseObjectCollList diffObjectList=new BaseObjectCollList();
 		
 		int count = 1;
 
@@ -76,8 +76,8 @@ namespace DortaRo.Elements.Edit
 
 		void UnselectObjects()
 		{
-			CadTool3dUniversal.DeSelectObjects(true, this.document, this.L);
-			CadTool3dUniversal.DeSelectObjects(true, this.document, this.M);
+			CadTool3dUniversal.DeSelectObjects(true, this.document, this.objectList);
+			CadTool3dUniversal.DeSelectObjects(true, this.document, this.diffObjectList);
 		}
 
 		#endregion
@@ -102,8 +102,8 @@ namespace DortaRo.Elements.Edit
 		}
 
 		/// <summary>
-		/// Runs as a two-step loop driven by count: 1 fills L with the elements to cut from, 2
-		/// fills M with the elements to subtract and runs DiffSolids, then count goes back to 1.
+		/// Runs as a two-step loop driven by count: 1 fills objectList with the elements to cut from, 2
+		/// fills diffObjectList with the elements to subtract and runs DiffSolids, then count goes back to 1.
 		/// </summary>
 		public override void OnDataReceived (Result result)
 		{
@@ -119,10 +119,10 @@ namespace DortaRo.Elements.Edit
 
 				if (count == 1)
 				{
-					this.L.AddRange(tmp.selectedObj); // first selection
+					this.objectList.AddRange(tmp.selectedObj); // first selection
 
 					// set given items back to normal (in case of beam = resore the long elements)
-					foreach (INcElement ncEle in L)
+					foreach (INcElement ncEle in objectList)
 					{
 						var element = ncEle as BConstructionalElement;
 						if (element != null)
@@ -136,15 +136,15 @@ namespace DortaRo.Elements.Edit
 				}
 				else if (count == 2)
 				{
-					this.M.AddRange(tmp.selectedObj); // second selection			- may be only 1 
+					this.diffObjectList.AddRange(tmp.selectedObj); // second selection			- may be only 1 
 
 
 					// set given items back to normal (in case of beam = resore the long elements)
 					UnselectObjects();
 					DiffSolids();
 
-					var nTmp = new BaseObjectCollList(this.L) ;
-					nTmp.AddRange(M);
+					var nTmp = new BaseObjectCollList(this.objectList) ;
+					nTmp.AddRange(diffObjectList);
 
 					// selectes
 					foreach (BaseObject iBaseObject in nTmp)
@@ -179,8 +179,8 @@ namespace DortaRo.Elements.Edit
 				{
 					// set given items back to normal (in case of beam = resore the long elements)
 					UnselectObjects();
-					this.L.Clear();
-					this.M.Clear();
+					this.objectList.Clear();
+					this.diffObjectList.Clear();
 					
 					count = 1;
 				}
@@ -212,8 +212,8 @@ namespace DortaRo.Elements.Edit
 		/// Gives outside access to the first and second selection lists; setting them replaces the
 		/// lists the tool works on.
 		/// </summary>
-		public BaseObjectCollList ObjectList { get { return this.L; } set { this.L = value; } }
-		public BaseObjectCollList DiffObjectList { get { return this.M; } set { this.M = value; } }
+		public BaseObjectCollList ObjectList { get { return this.objectList; } set { this.objectList = value; } }
+		public BaseObjectCollList DiffObjectList { get { return this.diffObjectList; } set { this.diffObjectList = value; } }
 		
 	}
 } // end of namespace
