@@ -25,7 +25,7 @@ namespace Brivelin.PlugIns.Graphics2D
 		/// A clone of the last chosen line properties, so later edits to this tool do not change
 		/// the shared base properties.
 		/// </summary>
-		Brivelin.CyCore.Graphics2D.Line2DProperties L;
+		Brivelin.CyCore.Graphics2D.Line2DProperties lineProperties;
 
 		/// <summary>
 		/// Line tool that draws an insulation symbol between the start point and the current point.
@@ -44,13 +44,13 @@ namespace Brivelin.PlugIns.Graphics2D
 			CyCore.Graphics2D.Line2DProperties temp = CyCore.Application.BaseProps.FindBaseProperties(typeof(CyCore.Graphics2D.BaseLine), 1) as CyCore.Graphics2D.Line2DProperties;
 			if (temp != null)
 			{
-				L = temp.Clone() as CyCore.Graphics2D.Line2DProperties;
+				lineProperties = temp.Clone() as CyCore.Graphics2D.Line2DProperties;
 			}
 
 
-			if (L == null)
+			if (lineProperties == null)
 			{
-				L = new CyCore.Graphics2D.Line2DProperties(typeof(CyCore.Graphics2D.BaseLine), 1);
+				lineProperties = new CyCore.Graphics2D.Line2DProperties(typeof(CyCore.Graphics2D.BaseLine), 1);
 			}
 		}
 
@@ -90,7 +90,7 @@ namespace Brivelin.PlugIns.Graphics2D
 		/// </summary>
 		protected virtual BaseLine CreateBaseInsulation(bool viewSpecific, Line3 line, bool showUserMessage)
 		{
-			return new BaseLine(this.document, viewSpecific, StartPoint, CurrentPoint, L);
+			return new BaseLine(this.document, viewSpecific, StartPoint, CurrentPoint, lineProperties);
 		}
 
 		protected override void CreateCursor()
@@ -107,7 +107,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			get
 			{
 				BasePropertiesCollList colProps = new BasePropertiesCollList();
-				int pos1 = colProps.Add(L);
+				int pos1 = colProps.Add(lineProperties);
 	
 				return colProps;
 			}
@@ -128,7 +128,7 @@ namespace Brivelin.PlugIns.Graphics2D
 		// private member variables
 		//
 
-		Brivelin.CyCore.Graphics2D.Line2DProperties L;
+		Brivelin.CyCore.Graphics2D.Line2DProperties lineProperties;
 
 		/// <summary>
 		/// Rectangle tool that draws insulation as a line whose deviation height is the width of
@@ -143,14 +143,14 @@ namespace Brivelin.PlugIns.Graphics2D
 			CyCore.Graphics2D.Line2DProperties temp = CyCore.Application.BaseProps.FindBaseProperties(typeof(CyCore.Graphics2D.BaseLine), 1) as CyCore.Graphics2D.Line2DProperties;
 			if (temp != null)
 			{
-				L = temp.Clone() as CyCore.Graphics2D.Line2DProperties;
+				lineProperties = temp.Clone() as CyCore.Graphics2D.Line2DProperties;
 			}
 			
 
-			if (L == null)
+			if (lineProperties == null)
 			{
 				
-				L = new CyCore.Graphics2D.Line2DProperties(typeof(CyCore.Graphics2D.BaseLine), 1);
+				lineProperties = new CyCore.Graphics2D.Line2DProperties(typeof(CyCore.Graphics2D.BaseLine), 1);
 			}
 
 
@@ -168,7 +168,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			get
 			{
 				BasePropertiesCollList colProps = new BasePropertiesCollList();
-				int pos1 = colProps.Add(L);
+				int pos1 = colProps.Add(lineProperties);
 
 				return colProps;
 			}
@@ -274,7 +274,7 @@ namespace Brivelin.PlugIns.Graphics2D
 			}
 
 			//clone the props and set the DeviationHeight
-			Line2DProperties Init_L = L.Clone() as Line2DProperties;
+			Line2DProperties Init_L = lineProperties.Clone() as Line2DProperties;
 			Init_L.DeviationHeight = dist;
 			return new BaseLine(this.document, viewSpecific, points[0], points[1], Init_L);
 		}
