@@ -441,15 +441,15 @@ namespace Brivelin.CyMath.Collections
 		///   A shallow copy of the<b>Poly2List</b>.</returns>
 		public virtual object Clone()
 		{
-			Poly2List L = new Poly2List( this._data.Count );
+			Poly2List clone = new Poly2List( this._data.Count );
 
 			// Shallow copy: both lists share the same Poly2 instances.
-			Array.Copy( this._data.Items, 0, L._data.Items, 0, this._data.Count );
+			Array.Copy( this._data.Items, 0, clone._data.Items, 0, this._data.Count );
 
-			L._data.Count = this._data.Count;
-			L._data.IsUnique = this._data.IsUnique;
+			clone._data.Count = this._data.Count;
+			clone._data.IsUnique = this._data.IsUnique;
 
-			return L;
+			return clone;
 		}
 
 		/// <summary>
@@ -477,9 +477,9 @@ namespace Brivelin.CyMath.Collections
 		public Poly2List Copy()
 		{
 			int count = this._data.Count;
-			Poly2List L = new Poly2List( count );
+			Poly2List copy = new Poly2List( count );
 			Poly2[] myArr = this._data.Items;
-			Poly2[] arr = L._data.Items;
+			Poly2[] arr = copy._data.Items;
 			for( int i = 0; i < count; i++ )
 			{
 				// Null entries stay null. Every other entry is cloned into a separate instance.
@@ -487,8 +487,8 @@ namespace Brivelin.CyMath.Collections
 				if( myArr[i] != null )
 					arr[i] = (Poly2)myArr[i].Clone();
 			}
-			L._data.Count = count;
-			return L;
+			copy._data.Count = count;
+			return copy;
 		}
 
 		/// <summary>
@@ -931,16 +931,16 @@ namespace Brivelin.CyMath.Collections
 		///   Removes all invalid polygon.</summary>
 		public void RemoveInvalidPolygons()
 		{
-			Poly2List L = new Poly2List();
+			Poly2List invalid = new Poly2List();
 
 			// Invalid polygons are collected first and removed afterwards, so removing items does
 			// not shift indexes during the scan. Remove deletes the first matching reference, so
 			// duplicate references are each removed once.
 			for (int i = 0; i < this.Count; i++)
 				if (!this[i].IsValid)
-					L.Add(this[i]);
+					invalid.Add(this[i]);
 
-			foreach (Poly2 p in L)
+			foreach (Poly2 p in invalid)
 				this.Remove(p);
 		}
 

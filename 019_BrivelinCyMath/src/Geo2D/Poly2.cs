@@ -2462,7 +2462,7 @@ namespace Brivelin.CyMath.Geo2D
             if (points.Count < 2)
                 return;
 
-            List<Vector2> L = new List<Vector2>();
+            List<Vector2> marked = new List<Vector2>();
             Vector2 first = points[0];
 
             // Runs two steps past the end so that the comparisons wrap around to the first point
@@ -2475,15 +2475,15 @@ namespace Brivelin.CyMath.Geo2D
 
                 if (Vector2.TestDistanceLower(first, points[m], tol)) 
                 {
-                    if (!L.Contains(points[m]))
-                        L.Add(points[m]);
+                    if (!marked.Contains(points[m]))
+                        marked.Add(points[m]);
                 } else 
                 {
                     first = points[m];
                 }
             }
 
-            foreach (Vector2 v in L) 
+            foreach (Vector2 v in marked) 
             {
                 points.Remove(v);
             }
