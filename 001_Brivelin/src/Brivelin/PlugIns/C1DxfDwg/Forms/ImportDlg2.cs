@@ -120,9 +120,9 @@ namespace Brivelin.Plugins.C1DxfDwg.Forms
         }
 
         /// <summary>
-        /// Outputs viewSize, the world-space size of the view's normal client area times scale, and scaleFactor, the
-        /// factor fitting a width-by-height drawing with 20% margin. Example: viewSize.x 120, width 200 gives
-        /// 120/(200*1.2) = 0.5. scaleFactor stays 1.0 on failure.
+        /// Outputs viewSize, the world-space size of the view's normal client area times scale,
+        /// and scaleFactor, the factor fitting a width-by-height drawing with 20% margin. Example:
+        /// viewSize.x 120, width 200 gives 120/(200*1.2) = 0.5. scaleFactor stays 1.0 on failure.
         /// </summary>
         internal static void ComputeViewSize(IView view, double scale, double width, double height, out Vector3 viewSize, out double scaleFactor)
         {
