@@ -32,7 +32,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
     {
         private BoundaryLegendProperties L;
 
-        private Poly3 ank;
+        private Poly3 boxPoly;
 
         #region constructors and initialization
 
@@ -91,8 +91,8 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
                 bool ret = offsetProvider.AddToggleOffsets(toggleOffsets, Modifications.Perhaps);
             }
 
-            ank = so.GetBoxPoly3();
-            ank.Closed = true;
+            boxPoly = so.GetBoxPoly3();
+            boxPoly.Closed = true;
         }
         #endregion constructors and initialization
 
@@ -107,7 +107,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.BoundaryLegend
             {
                 cs.TypeOfCursor = CursorStandard.CursorType.polyLineToCursor;
                 cs.Lines3DClear();
-                cs.Lines3DAddPoly(ank);
+                cs.Lines3DAddPoly(boxPoly);
             }
         }
 
