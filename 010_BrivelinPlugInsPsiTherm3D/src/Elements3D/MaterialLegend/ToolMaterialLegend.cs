@@ -26,7 +26,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
         /// <summary>
         /// Outline of the legend in 2D view coordinates, used by the cursor preview.
         /// </summary>
-        private Poly3 rh;
+        private Poly3 boxPoly;
         
         #region construction methods
 
@@ -82,15 +82,15 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
                 togo.AddToggleOffsets( toggleOffsets, Modifications.Translate );
 
             // The outline is built after the height is set so that it matches the table size.
-            rh = materialLegend.GetBoxPoly3();
-            rh.Closed = true;
+            boxPoly = materialLegend.GetBoxPoly3();
+            boxPoly.Closed = true;
 
             // Check for ViewMan2D:
             ViewMan2D viewMap2D = view.ViewMap.ViewMan as ViewMan2D;
             if( viewMap2D != null )
             {
                 // apply current 2D ViewMap-Transformation to symbol offset
-                rh.Transform( viewMap2D.Transform );
+                boxPoly.Transform( viewMap2D.Transform );
 
                 // Toggle offsets are moved into the same 2D frame as the outline so that they stay
                 // aligned with it.
@@ -107,7 +107,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.MaterialLegend
 
         public Poly3 Rect
         {
-            get { return rh; }
+            get { return boxPoly; }
         }
 
         #endregion
