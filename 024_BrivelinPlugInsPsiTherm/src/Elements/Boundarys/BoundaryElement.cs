@@ -238,7 +238,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
 
         private static double L = 0.5 * 0.075;
         private static double M = 0.075;
-        private static Poly3 amx = new Poly3(new Vector3List(new Vector3[]
+        private static Poly3 arrowPoly = new Poly3(new Vector3List(new Vector3[]
                                              {
                                                  new Vector3(-0.5 * L, 0.0, 0.0),
                                                  new Vector3(0.0, M, 0.0),
@@ -341,9 +341,9 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
                 // The arrow template is rebuilt after M and L are set so that it uses the current
                 // symbol height. Building it before they are set would give arrows of the previous
                 // size.
-                amx = CreateArrowPoly();
+                arrowPoly = CreateArrowPoly();
 
-                Poly3 poly = new Poly3(amx);
+                Poly3 poly = new Poly3(arrowPoly);
                 poly.Closed = true;
                 poly.Transform(temp);
                 InsertPoly(tm, poly, blp, bfp, blpf, v2dList);
@@ -360,7 +360,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
 
                 for (int i = 0; i < num; i++)
                 {
-                    poly = new Poly3(amx);
+                    poly = new Poly3(arrowPoly);
                     poly.Closed = true;
                     temp = Matrix4.Translation(tredelx2, -M, 0.0) * matrix;
                     poly.Transform(temp);
@@ -373,7 +373,7 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Boundarys
 
                 for (int i = 0; i < num; i++)
                 {
-                    poly = new Poly3(amx);
+                    poly = new Poly3(arrowPoly);
                     poly.Closed = true;
                     temp = Matrix4.Translation(tredelx2, -M, 0.0) * matrix;
                     poly.Transform(temp);
