@@ -101,14 +101,14 @@ namespace Brivelin.Glaserdiagramm
             if (n == 0) return;
 
             double rt = RSI + RSE;
-            foreach (Layer l in layers) rt += R(l);
+            foreach (Layer l in layers) rt += ThermalResistance(l);
             double dT = Tau_Temp_Innen - Tau_Temp_Aussen;
             double theta = Tau_Temp_Innen - (rt > 0 ? dT * RSI / rt : 0);
             for (int k = 0; k <= n; k++)
             {
                 if (k > 0)
                 {
-                    theta -= rt > 0 ? dT * R(layers[k - 1]) / rt : 0;
+                    theta -= rt > 0 ? dT * ThermalResistance(layers[k - 1]) / rt : 0;
                     sd[k] = sd[k - 1] + layers[k - 1].Mu * layers[k - 1].Thickness;
                 }
                 ps[k] = Saettigungsdruck(theta);
@@ -151,7 +151,7 @@ namespace Brivelin.Glaserdiagramm
             Verdunstung = (float)Math.Max(0, Dunst_Dauer * gV);
         }
 
-        private static double R(Layer l)
+        private static double ThermalResistance(Layer l)
         {
             return l.Lambda > 0 ? l.Thickness / l.Lambda : 0;
         }
