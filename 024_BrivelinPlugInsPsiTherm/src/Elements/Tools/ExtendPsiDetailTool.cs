@@ -37,11 +37,11 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 		#region Private inner classes
 		private class VV
 		{
-			public bool v;
+			public bool inside;
 			public bool trans;
-			public VV(bool v)
+			public VV(bool inside)
 			{
-				this.v = v;
+				this.inside = inside;
 			}
 		}
 		#endregion
@@ -412,10 +412,10 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 					var V3v = (VV)V3.Tag;
 					var V4v = (VV)V4.Tag;
 
-					if (V2v.v && V3v.v)
+					if (V2v.inside && V3v.inside)
 					{
 						// Grunde: TRUE , TRUE
-						if (V1v.v && V4v.v)
+						if (V1v.inside && V4v.inside)
 						{
 							if (!V2v.trans) { V2.Translate(translation); V2v.trans = true; }
 							if (!V3v.trans) { V3.Translate(translation); V3v.trans = true; }
@@ -424,14 +424,14 @@ namespace Brivelin.PlugIns.PsiTherm.Elements.Tools
 						var l11 = new Line3(V2t.Clone() as Vector3, V3t.Clone() as Vector3);
 						l11.Translate(translation);
 
-						if (!V1v.v)
+						if (!V1v.inside)
 						{
 							var l12 = new Line3(V1t.Clone() as Vector3, V2t.Clone() as Vector3);
 							var inter = l11.Intersection(l12);
 							if (inter.IsIntersecting) V2.CopyValuesFrom(inter.Intersection3);
 							else { if (!V2v.trans) V2.Translate(translation); } // kein Schnitt
 						}
-						if (!V4v.v)
+						if (!V4v.inside)
 						{
 
 							var l22 = new Line3(V3t.Clone() as Vector3, V4t.Clone() as Vector3);
