@@ -513,7 +513,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 				try
 				{
 					ISceneNode node = base.GetVisualizationObject();
-					SceneDrawing.RedrawOutlines((BConstructionalElement)this, (ISceneNode)this.visualizationObject);
+					SceneDrawing.RedrawOutlines(this, this.visualizationObject);
 					return this.visualizationObject;
 				}
 				catch
@@ -522,7 +522,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.Elements3D.Boundarys
 			}
 			ISceneNode newNode = base.GetVisualizationObject();
 			// A still valid cached node is reused instead of being recoloured.
-			if (SceneDrawing.TryDrawWireframe((BConstructionalElement)this, this.visualizationObject))
+			if (SceneDrawing.TryDrawWireframe(this, this.visualizationObject))
 			{
 				return this.visualizationObject;
 			}
