@@ -570,7 +570,7 @@ namespace Brivelin.CyCore.Collections
 			}
 			public void EnsureCapacity(int min)
 			{
-				int newCapacity = (Items.Length == 0) ? 16 : (Items.Length * 2);
+				int newCapacity = (Items.Length == 0) ? DefaultCapacity : (Items.Length * 2);
 				if (newCapacity < min)
 				{
 					newCapacity = min;
@@ -585,7 +585,7 @@ namespace Brivelin.CyCore.Collections
 				}
 				if (value == 0)
 				{
-					Items = new Brivelin.CyCore.V2D.V2DBoundingBox[16];
+					Items = new Brivelin.CyCore.V2D.V2DBoundingBox[DefaultCapacity];
 					return;
 				}
 				Brivelin.CyCore.V2D.V2DBoundingBox[] newItems = new Brivelin.CyCore.V2D.V2DBoundingBox[value];
