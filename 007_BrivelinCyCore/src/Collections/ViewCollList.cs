@@ -22,8 +22,7 @@ namespace Brivelin.CyCore.Collections
         {
 
             /// <summary>
-            /// Default capacity for a new list. EnsureCapacity and SetCapacity repeat the 16 as a
-            /// literal, so a change here must be made there too.
+            /// Default capacity for a new list, also used by EnsureCapacity and SetCapacity.
             /// </summary>
             [NineRays.Obfuscator.NotObfuscateAttribute]
             public const Int32 DefaultCapacity = 16;
@@ -83,7 +82,7 @@ namespace Brivelin.CyCore.Collections
             /// </summary>
             public void EnsureCapacity(Int32 value)
             {
-                Int32 v = Items.Length == 0 ? 16 : Items.Length * 2;
+                Int32 v = Items.Length == 0 ? DefaultCapacity : Items.Length * 2;
                 if (v < value)
                 {
                     v = value;
@@ -101,7 +100,7 @@ namespace Brivelin.CyCore.Collections
                 // is fine only because Count is 0 whenever the public callers reach this branch.
                 if (value == 0)
                 {
-                    Items = new Brivelin.CyCore.IView[16];
+                    Items = new Brivelin.CyCore.IView[DefaultCapacity];
                 }
                 else
                 {
