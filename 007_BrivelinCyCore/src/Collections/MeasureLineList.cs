@@ -60,7 +60,7 @@ namespace Brivelin.CyCore.Collections {
                 if(value == 0)
                 {
 					#pragma warning disable 618
-                    Items = new Brivelin.CyCore.Measurement.BMeasureLine[16];
+                    Items = new Brivelin.CyCore.Measurement.BMeasureLine[DefaultCapacity];
 					#pragma warning restore 618
                 }
                 else
@@ -251,7 +251,7 @@ namespace Brivelin.CyCore.Collections {
         public MeasureLineList()
         {
             this._data = new Data();
-            this._data.Items = new Brivelin.CyCore.Measurement.BMeasureLine[16];
+            this._data.Items = new Brivelin.CyCore.Measurement.BMeasureLine[Data.DefaultCapacity];
         }
 
         public MeasureLineList(int capacity)
