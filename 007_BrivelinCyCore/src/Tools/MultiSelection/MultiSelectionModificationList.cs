@@ -58,7 +58,7 @@ namespace Brivelin.CyCore.Tools.MultiSelection
 			public void EnsureCapacity(int minimum)
 			{
 				int capacity = Items.Length == 0 ?
-					16 : Items.Length * 2;
+					DefaultCapacity : Items.Length * 2;
 				if (capacity < minimum)
 				capacity = minimum;
 				SetCapacity(capacity);
@@ -70,7 +70,7 @@ namespace Brivelin.CyCore.Tools.MultiSelection
 				// A requested capacity of zero still allocates 16 slots, so TrimToSize on an empty
 				// list does not leave a zero-length array.
 				if (capacity == 0)
-				Items = new MultiSelectionModification[16];
+				Items = new MultiSelectionModification[DefaultCapacity];
 				else
 				{
 					MultiSelectionModification[] items =
@@ -146,7 +146,7 @@ namespace Brivelin.CyCore.Tools.MultiSelection
 		: base()
 		{
 			_data = new Data();
-			_data.Items = new MultiSelectionModification[16];
+			_data.Items = new MultiSelectionModification[Data.DefaultCapacity];
 		}
 		
 		public
