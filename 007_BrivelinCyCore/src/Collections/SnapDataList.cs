@@ -872,7 +872,7 @@ namespace Brivelin.CyCore.Collections
 			{
 				// An empty array grows to 16 slots, otherwise to double its length. If the
 				// requested size is larger, that size is used instead.
-				int temp = this.Items.Length==0 ?  16 : this.Items.Length*2;
+				int temp = this.Items.Length==0 ?  DefaultCapacity : this.Items.Length*2;
 				if(temp<value)
 					temp = value;
 				this.SetCapacity(temp);
