@@ -1,5 +1,4 @@
 using System;
-using System.Collections;
 using System.Threading;
 using System.Windows.Forms;
 using Infragistics.Win.UltraWinToolbars;
