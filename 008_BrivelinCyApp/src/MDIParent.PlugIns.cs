@@ -292,7 +292,7 @@ namespace Brivelin.CyApp
                 MainToolbarsManager.EventManager.SetEnabled(ToolbarEventIds.ToolClick, false);
 
                 ClearStateButtonToolGroup();
-                MakeToolActiveAndVisible(this.mSingleViewTool, this.mCategoryToolsToolbar, false);
+                CheckToolInGroup(this.mSingleViewTool, this.mCategoryToolsToolbar, false);
 
                 ResetModificationToolbarButtons();
 

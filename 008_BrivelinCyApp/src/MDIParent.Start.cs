@@ -126,11 +126,6 @@ namespace Brivelin.CyApp
 			CheckToolInGroup(checkedTool, toolbar, visibleOnly);
 		}
 
-		private void MakeToolActiveAndVisible(ToolBase checkedTool, UltraToolbar toolbar, bool visibleOnly)
-		{
-			CheckToolInGroup(checkedTool, toolbar, visibleOnly);
-		}
-
 		private void SetCurrentViewToggles(bool enabled, ViewMap3D viewMap)
 		{
 			UpdateViewTools(enabled, viewMap);
