@@ -343,8 +343,8 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                 RemoveShortEdges();
                 SplitExLines(ExtraLine, out bRc);
                 RemoveShortEdges();
-                // Elements are reassigned before linking so that each module's iv matches Elements
-                // again after the removals and splits.
+                // Elements are reassigned before linking so that each module's Elements list matches the mesh's
+                // Elements again after the removals and splits.
                 AssignElementsToModules();
                 LinkNodes(Elements);
 
@@ -788,7 +788,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                     {
                         if (module.Equals(other)) continue;
 
-                        // Only node pairs closer than the smaller iz of the two modules, but
+                        // Only node pairs closer than the smaller JoinDistance of the two modules, but
                         // farther apart than 1e-8, are merged.
                         double maxDist = Math.Min(module.JoinDistance, other.JoinDistance);
                         foreach (MeshEdge otherEdge in other.BorderEdges)
@@ -806,7 +806,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
                                 {
                                     // The branch depends on which edge is shorter, and decides
                                     // which module's node is tested first before merging. A node
-                                    // is only moved when its module's H check fails.
+                                    // is only moved when its module's IsZoneCorner check fails.
                                     if (otherEdge.Length < edge.Length + mc_eps_lin)
                                     {
                                         Vector2 vOther = otherEdge.End.ToVector2();
@@ -1485,7 +1485,7 @@ namespace Brivelin.PlugIns.PsiTherm.Mesh
 
             foreach (MeshElement rd in elementlist)
             {
-                // The removed element is also taken out of its module's iv, so module lists never
+                // The removed element is also taken out of its module's Elements, so module lists never
                 // keep dropped elements.
                 if (rd.Owner != null &&  rd.Owner is MeshZone )
                 {
