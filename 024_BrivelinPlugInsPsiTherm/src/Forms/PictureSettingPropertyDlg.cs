@@ -254,6 +254,19 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             // One combo entry is added per distinct BitmapType, taken from the first setting of
             // that type and in list order. cbType_ValueChanged maps the selected combo index back
             // to that first setting in m_lstPropeties.
+            foreach (PictureSettingProperties setting in FirstSettingPerType())
+            {
+                cbSelectedType.Items.Add(setting.BitmapType.ToString());
+            }
+        }
+
+        /// <summary>
+        /// The first setting of each distinct BitmapType in m_lstPropeties, in list order: the
+        /// settings behind the combo entries.
+        /// </summary>
+        private List<PictureSettingProperties> FirstSettingPerType()
+        {
+            List<PictureSettingProperties> firstSettings = new List<PictureSettingProperties>();
             List<PictureSetting.BitmapType> lstTypeAssi = new List<PictureSetting.BitmapType>();
             foreach (PictureSettingProperties setting in m_lstPropeties)
             {
@@ -261,10 +274,11 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 {
                     lstTypeAssi.Add(setting.BitmapType);
 
-                    cbSelectedType.Items.Add(setting.BitmapType.ToString());
+                    firstSettings.Add(setting);
                 }
 
             }
+            return firstSettings;
         }
 
         /// <summary>
@@ -412,24 +426,12 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
             if (cbSelectedType.SelectedIndex < 0 || cbSelectedType.SelectedIndex > m_lstPropeties.Count)
             { return; }
 
-            PictureSettingProperties curSetting = null;
-            List<PictureSetting.BitmapType> lstTypeAssi = new List<PictureSetting.BitmapType>();
-            foreach (PictureSettingProperties setting in m_lstPropeties)
-            {
-                if (!lstTypeAssi.Contains(setting.BitmapType))
-                {
-                    if (lstTypeAssi.Count == cbSelectedType.SelectedIndex)
-                    {
-                        curSetting = setting;
-                        break;
-                    }
-                    lstTypeAssi.Add(setting.BitmapType);
-                }
-            }
-            if (curSetting == null)
+            List<PictureSettingProperties> firstSettings = FirstSettingPerType();
+            if (cbSelectedType.SelectedIndex >= firstSettings.Count)
             {
                 return;
             }
+            PictureSettingProperties curSetting = firstSettings[cbSelectedType.SelectedIndex];
 
             RefreshCombox(curSetting);
             // Changing the picture type also asks for a new standard picture. Display mode and
