@@ -73,10 +73,7 @@ Public Class ProjektTests
         Rufe("Modul_Start", "Version_setzen")
         Dim Temp As String = Path.Combine(Ordner, "Temp") & Path.DirectorySeparatorChar
         Directory.CreateDirectory(Temp)
-        Dim Version = Variable("VB_Version")
-        Dim Box As ValueType = Version.GetValue(Nothing)
-        Setze(Box, "TempPfad", Temp)
-        Version.SetValue(Nothing, Box)
+        Setze_Variable("VB_Version", "TempPfad", Temp)
         Rufe("Modul_Variablen", "Variablen_Zuruecksetzen")
         Return Temp
     End Function
