@@ -96,11 +96,17 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
         static PsiDetailElement Wall(out IView view)
         {
             PsiDetailElement detail = Detail(out view);
+            DrawWall(detail);
+            return detail;
+        }
+
+        // The wall's two zones and its inside and outside boundaries.
+        static void DrawWall(PsiDetailElement detail)
+        {
             Zone(detail, Poly(0, 0, 0.2, 0, 0.2, 1, 0, 1), 1.0);
             Zone(detail, Poly(0.2, 0, 0.3, 0, 0.3, 1, 0.2, 1), 0.05);
             Assert.True(detail.CreateHeatBoundary(BoundaryType.inside, Poly(0, 1, 0, 0), System.Drawing.Color.Red, "i", 20, 0.13, 20, 0.25));
             Assert.True(detail.CreateHeatBoundary(BoundaryType.outside, Poly(0.3, 0, 0.3, 1), System.Drawing.Color.Blue, "e", -5, 0.04, -5, 0.04));
-            return detail;
         }
 
         // By hand: R = 0.13 + 0.2 / 1.0 + 0.1 / 0.05 + 0.04 = 2.37 m²K/W, q = 25 / 2.37 = 10.549 W/m; with the
@@ -148,10 +154,7 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             detail.PsiProps.CalcWithFemCalculation = true;
             detail.ExternCalc(view, false);
 
-            Zone(detail, Poly(0, 0, 0.2, 0, 0.2, 1, 0, 1), 1.0);
-            Zone(detail, Poly(0.2, 0, 0.3, 0, 0.3, 1, 0.2, 1), 0.05);
-            Assert.True(detail.CreateHeatBoundary(BoundaryType.inside, Poly(0, 1, 0, 0), System.Drawing.Color.Red, "i", 20, 0.13, 20, 0.25));
-            Assert.True(detail.CreateHeatBoundary(BoundaryType.outside, Poly(0.3, 0, 0.3, 1), System.Drawing.Color.Blue, "e", -5, 0.04, -5, 0.04));
+            DrawWall(detail);
             detail.ExternCalc(view, false);
 
             Assert.Equal(25.0 / 2.37, detail.FemHeat2D.HeatFlowPerMeter, 3);
