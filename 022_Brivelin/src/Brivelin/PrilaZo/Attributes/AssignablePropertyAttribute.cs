@@ -42,15 +42,7 @@ namespace Brivelin.PrilaZo.Attributes {
                         result = (getStringMethod.Invoke(null, new object[] {
                                     this.resourceID}) as string);
                     }
-                    catch (SystemException ex) {
-                        Logging.Log(this, "Error resolving resource string. ", ex.Message, LoggingType.ExceptionCaught);
-                        result = resourceID;
-                    }
-                    catch (TargetInvocationException ex) {
-                        Logging.Log(this, "Error resolving resource string. ", ex.Message, LoggingType.ExceptionCaught);
-                        result = resourceID;
-                    }
-                    catch (TargetException ex) {
+                    catch (Exception ex) when (ex is SystemException || ex is TargetInvocationException || ex is TargetException) {
                         Logging.Log(this, "Error resolving resource string. ", ex.Message, LoggingType.ExceptionCaught);
                         result = resourceID;
                     }
