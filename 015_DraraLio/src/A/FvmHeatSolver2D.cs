@@ -1281,7 +1281,7 @@ namespace A
                         cx = outer;
                 }
 
-                // A segment with T below 2 gets no inner neighbour.
+                // A segment with CellCount below 2 gets no inner neighbour.
                 if (cell.CellCount < 2)
                 {
                     ix = null;
@@ -1377,7 +1377,7 @@ namespace A
 
         /// <summary>
         /// Splits the grid into maximal runs of consecutive non-null cells. Rows are scanned along
-        /// x, with P set to the row j. Columns are scanned along y, with P set to the column i. A
+        /// x, with J set to the row j. Columns are scanned along y, with J set to the column i. A
         /// gap ends the current run. A run reaching the grid edge is added after the loop.
         /// </summary>
         private void PartitioningIntoCells()
@@ -1391,7 +1391,7 @@ namespace A
                 {
                     if (this.GetCell(j, i) != null)
                     {
-                        // A fresh HeatBlock is taken to have L below zero, which marks it as not yet
+                        // A fresh HeatBlock is taken to have StartI below zero, which marks it as not yet
                         // started.
                         if (cell.StartI < 0)
                         {
