@@ -371,8 +371,8 @@ namespace Brivelin.CyMath.HiddenLine.Internal
 				{
 					_o1 = 0;
 				}
-				// Records where the edge will land in the owner's edge list before L is called.
-				// This assumes L appends exactly one item.
+				// Records where the edge will land in the owner's edge list before AddDirection is called.
+				// This assumes AddDirection appends exactly one item.
 				this.EdgeIndices[_j] = this.Owner.directions.Count;
 				if (!this.Owner.AddDirection(_ePtr.GetVertex(_j), _ePtr.GetVertex(_o1)))
 				{
