@@ -90,35 +90,27 @@ namespace Brivelin.CyAEC.Elements.Roof
 		}
 
 		/// <summary>
-		/// Axes of the walls and the sections of the roof engine through the type's shape.
-		/// </summary>
-		protected Line3 LeftWallLine(PlanePN backPlane) { return mShape.GetLeftWallLine(backPlane); }
-		protected Line3 RightWallLine(PlanePN backPlane) { return mShape.GetRightWallLine(backPlane); }
-		protected Line3 FrontWallLine(PlanePN backPlane) { return mShape.GetFrontWallLine(backPlane); }
-		protected void AddSections(GarmeZoSection parentSection, GarmeZoStyle destination, int dormerIndex)
-		{
-			mShape.AddSectionsToStyle(parentSection, destination, dormerIndex);
-		}
-
-		/// <summary>
 		/// Axis of the left wall cut by the back plane; null when the dormer has none.
 		/// </summary>
-		internal abstract Line3 GetLeftWallLine(PlanePN backPlane);
+		internal Line3 GetLeftWallLine(PlanePN backPlane) { return mShape.GetLeftWallLine(backPlane); }
 
 		/// <summary>
 		/// Axis of the right wall cut by the back plane; null when the dormer has none.
 		/// </summary>
-		internal abstract Line3 GetRightWallLine(PlanePN backPlane);
+		internal Line3 GetRightWallLine(PlanePN backPlane) { return mShape.GetRightWallLine(backPlane); }
 
 		/// <summary>
 		/// Axis of the front wall cut by the back plane; null when the dormer has none.
 		/// </summary>
-		internal abstract Line3 GetFrontWallLine(PlanePN backPlane);
+		internal Line3 GetFrontWallLine(PlanePN backPlane) { return mShape.GetFrontWallLine(backPlane); }
 
 		/// <summary>
 		/// Adds the dormer's sections to the roof style, as dormer dormerIndex of the main roof section.
 		/// </summary>
-		internal abstract void AddSectionsToStyle(GarmeZoSection parentSection, GarmeZoStyle destination, int dormerIndex);
+		internal void AddSectionsToStyle(GarmeZoSection parentSection, GarmeZoStyle destination, int dormerIndex)
+		{
+			mShape.AddSectionsToStyle(parentSection, destination, dormerIndex);
+		}
 
 		#endregion
 	}
