@@ -693,8 +693,6 @@ namespace Brivelin.AECPlus.BatiRoof
             EavesCapCrease.ParentSection = this;
         }
 
-        internal void YL() { UpdateCreaseReferences(); }
-
         public override void CopyValuesTo(RoofSection destination)
         {
             Section target = destination as Section;

@@ -68,7 +68,7 @@ namespace Brivelin.AECPlus.Elements.Roof
 			else
 			{
 				// Without explicit roof properties the base properties registered for
-				// BaseRoofShape supply the defaults; if none exist, only CalcCreases and YL run.
+				// BaseRoofShape supply the defaults; if none exist, only CalcCreases and UpdateCreaseReferences run.
 				rsp = (RoofShapeProperties)Brivelin.CyCore.Application.BaseProps.FindBaseProperties(typeof(BaseRoofShape), 0);
 			}
 			if (rsp != null)
