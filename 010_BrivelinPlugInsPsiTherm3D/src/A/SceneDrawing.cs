@@ -128,7 +128,7 @@ namespace A
 
                         if (!(node2 == null))
                         {
-                            // Existing lines are cleared first because SceneDrawing.L for a solid only
+                            // Existing lines are cleared first because SceneDrawing.AddSolidLines only
                             // appends, and a repeated call would otherwise stack duplicate
                             // outlines.
                             node2.Lines3D.Clear();
