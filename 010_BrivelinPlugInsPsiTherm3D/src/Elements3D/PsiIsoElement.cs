@@ -15,9 +15,7 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Drawing;
-using System.Globalization;
 using System.Runtime.Serialization;
-using System.Threading;
 using System.Windows.Forms;
 
 namespace Brivelin.PlugIns.PsiTherm3D.Elements3D

@@ -1,8 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using System.Globalization;
-using System.Threading;
 using Brivelin.PlugIns.PsiTherm3D.Mesh;
 using Brivelin.CyGUI;
 using DraraLio;
