@@ -2,7 +2,9 @@ using System;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Windows.Forms;
 using Brivelin.CyCore.V2D;
+using Brivelin.CyGUI.Controls;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo2D;
 using CADImport;
@@ -128,6 +130,19 @@ namespace Brivelin.Plugins.C1DxfDwg.Tests
             Assert.Equal(System.Drawing.Color.FromArgb(255, 0, 0).ToArgb(), ((V2DLine)objects[0]).LineProps.LineColor.ToArgb());
             Assert.Equal(System.Drawing.Color.FromArgb(0, 255, 0).ToArgb(), ((V2DLine)objects[1]).LineProps.LineColor.ToArgb());
             Assert.Equal(System.Drawing.Color.Black.ToArgb(), ((V2DLine)objects[2]).LineProps.LineColor.ToArgb());
+        }
+
+        /// <summary>The scale dialog on a measured length of 2.5: a real length of 5 typed and left gives the factor 0.5.</summary>
+        [Fact]
+        public void ARealLengthTypedAndLeftOnTheScaleDialogGivesTheFactor()
+        {
+            using (ScaleDlg dialog = new ScaleDlg(2.5))
+            {
+                NumericEditor real = (NumericEditor)typeof(ScaleDlg).GetField("numRealLength", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(dialog);
+                real.Value = 5.0;
+                typeof(Control).GetMethod("OnLeave", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(real, new object[] { EventArgs.Empty });
+                Assert.Equal(0.5, dialog.ScalFactor, 6);
+            }
         }
     }
 }

@@ -129,6 +129,14 @@ namespace Brivelin.Plugins.C1DxfDwg
         }
 
         /// <summary>
+        /// Editing the real length keeps the measured length and recomputes the factor.
+        /// </summary>
+        private void RealLength_Leave(object sender, EventArgs e)
+        {
+            bool flag = this.UpdateScaleFactor();
+        }
+
+        /// <summary>
         /// Editing the factor keeps the real length and recomputes the measured length rather than
         /// the other way round.
         /// </summary>
@@ -201,6 +209,7 @@ namespace Brivelin.Plugins.C1DxfDwg
             this.numRealLength.Name = C.L(1377);
             this.numRealLength.Value = 1.0;
             this.numRealLength.ValueType = NumericValueType.Common;
+            this.numRealLength.Leave += new EventHandler(this.RealLength_Leave);
             this.numMeasuredLength.BackColor = SystemColors.Control;
             this.numMeasuredLength.BatiValueType = eBatiNumericValueType.GeoLenMeter;
             componentResourceManager.ApplyResources(this.numMeasuredLength, C.L(1404));
