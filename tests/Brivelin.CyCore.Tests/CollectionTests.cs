@@ -37,6 +37,15 @@ namespace Brivelin.CyCore.Tests
         }
 
         [Fact]
+        public void AReadOnlyDictionaryRefusesAnInsert()
+        {
+            var lists = new BaseObjectV2DObjectListDictionary();
+            var readOnly = BaseObjectV2DObjectListDictionary.ReadOnly(lists);
+            Assert.Throws<NotSupportedException>(() => readOnly.Insert(0, null, new V2DObjectList()));
+            Assert.Equal(0, lists.Count);
+        }
+
+        [Fact]
         public void PairsWithoutAKeyCompareWithoutThrowing()
         {
             Assert.True(default(BaseObjectISceneNodePair) == default(BaseObjectISceneNodePair));

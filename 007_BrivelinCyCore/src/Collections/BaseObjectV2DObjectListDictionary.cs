@@ -941,6 +941,11 @@ namespace Brivelin.CyCore.Collections
 				return new ReadOnlyWrapper(((BaseObjectV2DObjectListDictionary)base.Clone())._data);
 			}
 
+			public override void Insert(int index, BaseObject key, V2DObjectList value)
+			{
+				throw new NotSupportedException(A.UA.L(128346));
+			}
+
 			public override void RemoveAt(int index)
 			{
 				throw new NotSupportedException(A.UA.L(128346));
