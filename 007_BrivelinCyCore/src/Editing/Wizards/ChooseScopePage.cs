@@ -62,7 +62,7 @@ namespace Brivelin.CyCore.Editing.Wizards
                 // The option values 0, 1 and 2 are cast straight to the enum, so the item order
                 // must match ActiveFoil, AllFoils and ChosenFoils.
                 dlgChooseScope.ScopeType = (ChooseScopeData.ChooseScopeType)usopScope.Value;
-                result = UpdateDialogDataResult.DialogUpdated;
+                result = UpdateDialogDataResult.DataValidated;
             }
             else
             {
@@ -70,7 +70,7 @@ namespace Brivelin.CyCore.Editing.Wizards
                 // data without a separate copy-back.
                 fsLbxFoils.FoilSelection = dlgChooseScope.FoilSelection;
                 usopScope.Value = (int)dlgChooseScope.ScopeType;
-                result = UpdateDialogDataResult.DataValidated;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
 
             // The foil list is enabled only for ChosenFoils, and this is re-evaluated after either

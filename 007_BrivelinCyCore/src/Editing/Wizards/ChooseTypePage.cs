@@ -70,11 +70,11 @@ namespace Brivelin.CyCore.Editing.Wizards
             // list. Only the direction is reported.
             if(updateDialogData)
             {
-                result = UpdateDialogDataResult.DialogUpdated;
+                result = UpdateDialogDataResult.DataValidated;
             }
             else
             {
-                result = UpdateDialogDataResult.DataValidated;
+                result = UpdateDialogDataResult.DialogUpdated;
             }
 
             updatingDialogData = false;
