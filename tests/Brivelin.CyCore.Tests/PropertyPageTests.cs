@@ -1,4 +1,5 @@
 using Brivelin.CyCore.Editing.Wizards;
+using Brivelin.CyCore.Graphics3D;
 using Brivelin.CyGUI.Base;
 using Xunit;
 
@@ -19,6 +20,11 @@ namespace Brivelin.CyCore.Tests
             public UpdateDialogDataResult Update(bool fromControls) { return UpdateDialogData(fromControls); }
         }
 
+        private class ViewPointPage : ViewPointPropertiesPage
+        {
+            public UpdateDialogDataResult Update(bool fromControls) { return UpdateDialogData(fromControls); }
+        }
+
         [Fact]
         public void WizardPagesReportControlsToDataAsDataValidated()
         {
@@ -32,6 +38,19 @@ namespace Brivelin.CyCore.Tests
                 Assert.Equal(UpdateDialogDataResult.DataValidated, scope.Update(true));
                 Assert.Equal(UpdateDialogDataResult.DialogUpdated, type.Update(false));
                 Assert.Equal(UpdateDialogDataResult.DataValidated, type.Update(true));
+            }
+        }
+
+        [Fact]
+        public void ViewPointPageReportsControlsToDataAsDataValidated()
+        {
+            var data = new ViewPointProperties();
+            data.ObjectName = "North";
+            using (var page = new ViewPointPage())
+            {
+                page.SetDataReference(data);
+                Assert.Equal(UpdateDialogDataResult.DialogUpdated, page.Update(false));
+                Assert.Equal(UpdateDialogDataResult.DataValidated, page.Update(true));
             }
         }
     }

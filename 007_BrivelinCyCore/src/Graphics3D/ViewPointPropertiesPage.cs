@@ -132,7 +132,7 @@ namespace Brivelin.CyCore.Graphics3D
     /// <summary>
     /// Passes data of the ViewPointProperties to their dialog controls or back to them respectively
     /// </summary>
-    /// <param name="updateDialogData">Specifies the update direction (if true, dialog is being updated with data)</param>
+    /// <param name="updateDialogData">Specifies the update direction (if true, data is being updated from the dialog)</param>
     /// <returns>Result of update</returns>
     protected override UpdateDialogDataResult UpdateDialogData(bool updateDialogData) {
       //like in CyDioalogPages we include protection against recursive calls after calling 
@@ -152,7 +152,7 @@ namespace Brivelin.CyCore.Graphics3D
       }
 
       if(updateDialogData) {
-        result = UpdateDialogDataResult.DialogUpdated;
+        result = UpdateDialogDataResult.DataValidated;
       } 
       else {
         //an empty name gets a default name that is unique for the foil
@@ -165,7 +165,7 @@ namespace Brivelin.CyCore.Graphics3D
         }
         // This runs after the default name is chosen, so the text box shows the final unique name.
         _txtBoxName.Text = properties.ObjectName;
-        result = UpdateDialogDataResult.DataValidated;
+        result = UpdateDialogDataResult.DialogUpdated;
       }
       // free protection flag
       updatingDialogData = false;
