@@ -1,5 +1,6 @@
 using Brivelin.CyCore.Editing.Wizards;
 using Brivelin.CyCore.Graphics3D;
+using Brivelin.CyCore.Measuring;
 using Brivelin.CyGUI.Base;
 using Xunit;
 
@@ -21,6 +22,11 @@ namespace Brivelin.CyCore.Tests
         }
 
         private class ViewPointPage : ViewPointPropertiesPage
+        {
+            public UpdateDialogDataResult Update(bool fromControls) { return UpdateDialogData(fromControls); }
+        }
+
+        private class MeasuringPage : MeasuringPropertyPage
         {
             public UpdateDialogDataResult Update(bool fromControls) { return UpdateDialogData(fromControls); }
         }
@@ -51,6 +57,16 @@ namespace Brivelin.CyCore.Tests
                 page.SetDataReference(data);
                 Assert.Equal(UpdateDialogDataResult.DialogUpdated, page.Update(false));
                 Assert.Equal(UpdateDialogDataResult.DataValidated, page.Update(true));
+            }
+        }
+
+        [Fact]
+        public void MeasuringPageReportsALoadAsDialogUpdated()
+        {
+            using (var page = new MeasuringPage())
+            {
+                page.SetDataReference(new MeasuringProperties());
+                Assert.Equal(UpdateDialogDataResult.DialogUpdated, page.Update(false));
             }
         }
     }

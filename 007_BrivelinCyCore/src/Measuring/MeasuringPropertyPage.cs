@@ -102,9 +102,7 @@ namespace Brivelin.CyCore.Measuring
 			{
 				this.PermanentCheckBox.Checked = props.Permanent;
 
-				// Loading controls from the properties reports UpdatingFailed, not Updated, so
-				// only the direction that writes into the properties counts as an update.
-				result = UpdateDialogDataResult.NoOperation;
+				result = UpdateDialogDataResult.DialogUpdated;
 			}
 			else // update props (data from dialog controls)
 			{
