@@ -323,6 +323,16 @@ namespace Brivelin.AECPlus.Tests
         }
 
         [Fact]
+        public void ARequestedCountOfIntermediateBeamsComesBetweenTheFixedOuterBeams()
+        {
+            // 4 m, both outer beams fixed (the defaults), three beams asked for between them
+            ParamDivideVariable divider = new ParamDivideVariable();
+            divider.mCntSep = 3;
+
+            Assert.Equal(5, divider.GetAxisDists().Count);
+        }
+
+        [Fact]
         public void BeamSeparationDataCopiesBeforeAnySeparation()
         {
             BeamSeperateProperties copy = new BeamSeperateProperties();

@@ -703,14 +703,9 @@ namespace Brivelin.AECPlus.Elements.Beams
             double mc = axisMeasure;
             if (cnt > 0)
             {
-                // Turns the requested number of intermediate beams into a number of gaps and takes
-                // off the edges that carry their own axis. With mCntSep 3 and both edges fixed,
-                // cnt is 3+1-2 = 2.
+                // Turns the requested number of intermediate beams into a number of gaps; the
+                // fixed edges carry their own axes besides them. With mCntSep 3, cnt is 3+1 = 4.
                 cnt++;
-                if (mFixStart)
-                    cnt--;
-                if (mFixEnd)
-                    cnt--;
             }
             else
                 cnt = (int)(breite / mAboutAxisMeasure) + 1;
