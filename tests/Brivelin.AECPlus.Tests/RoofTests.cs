@@ -190,6 +190,18 @@ namespace Brivelin.AECPlus.Tests
         }
 
         [Fact]
+        public void AnAxisWhollyInsideAnOpeningIsDropped()
+        {
+            Poly3 opening = new Poly3();
+            foreach (double[] corner in new[] { new[] { 0.0, 0.0 }, new[] { 4.0, 0.0 }, new[] { 4.0, 4.0 }, new[] { 0.0, 4.0 } })
+                opening.Points.Add(new Vector3(corner[0], corner[1], 0));
+            RayXYZArray axes = new RayXYZArray();
+            axes.Add(new RayXYZ(1, 2, 0, 2, 0, 0));
+
+            Assert.Equal(0, GeoTools.AxisClipping.ClippAxisList(axes, new Poly3List { opening }, true).Count);
+        }
+
+        [Fact]
         public void ARafterOnTheEavesSectionIsFittedFromTheEavesEdgeToTheRidgeAndCutAtBothEnds()
         {
             // hipped, 45 degrees, 10 x 8: from the eave (y = 0) the ridge is 4 away in plan

@@ -498,7 +498,7 @@ namespace Brivelin.AECPlus.GeoTools
     /// <summary>
     /// Keeps the parts of each axis outside the merged holes. Hole crossings plus any axis end
     /// outside every hole are sorted along the axis and paired. An axis that meets the holes fewer
-    /// than two times is returned unchanged.
+    /// than two times is returned unchanged, unless both its ends lie inside the holes.
     /// </summary>
     public static RayXYZArray ClippAxisList(RayXYZArray rayList, Poly3List holes, bool raysAsLine)
     {
@@ -553,7 +553,7 @@ namespace Brivelin.AECPlus.GeoTools
                   if(newAxis.Dir.Length > 0.0001) { newRayList.Add(newAxis); }
                 }
               }
-              else
+              else if (!IsPointinsideOfAPoly(holes2d, new Vector2(axis.Org)) || !IsPointinsideOfAPoly(holes2d, new Vector2(axis.End)))
               {
                 newRayList.Add(axis);
               }
