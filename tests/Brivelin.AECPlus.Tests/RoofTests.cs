@@ -2,17 +2,20 @@ using System;
 using System.Reflection;
 using Brivelin.AECPlus.BatiRoof;
 using Brivelin.AECPlus.Elements.Beams;
+using Brivelin.AECPlus.Elements.Drilling;
 using Brivelin.AECPlus.Elements.Roof;
 using Brivelin.CyAEC;
 using Brivelin.CyAEC.Model;
 using Brivelin.CyAEC.Tests;
 using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
+using Brivelin.CyGUI.Base;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
 using Brivelin.CyMath.Geo2D;
 using Brivelin.CyMath.Geo3D;
 using Brivelin.CyNcStruct.Lib3D;
+using Brivelin.PrilaZo.Configuration;
 using Xunit;
 
 namespace Brivelin.AECPlus.Tests
@@ -342,6 +345,21 @@ namespace Brivelin.AECPlus.Tests
             divider.mCntSep = 3;
 
             Assert.Equal(5, divider.GetAxisDists().Count);
+        }
+
+        [Fact]
+        public void AJointsWidthIsKeptAsItsDefault()
+        {
+            CyConfig config = new CyConfig("aecplus-defaults-" + Guid.NewGuid().ToString("N"), false, CyConfigStorageType.TempPath);
+            CyDialogDefaultsEventArgs defaults = new CyDialogDefaultsEventArgs { ConfigCategory = config.Categories["Drilling", true] };
+            DrillingBaseElementProperties stored = new DrillingBaseElementProperties(typeof(DrillingBaseElement), 0, false);
+            stored.Width = 0.3;
+            Assert.True(stored.WriteDefaults(defaults));
+
+            DrillingBaseElementProperties read = new DrillingBaseElementProperties(typeof(DrillingBaseElement), 0, false);
+            Assert.True(read.ReadDefaults(defaults));
+            Assert.Equal(0.3, read.Width, 9);
+            System.IO.File.Delete(config.Path);
         }
 
         [Fact]

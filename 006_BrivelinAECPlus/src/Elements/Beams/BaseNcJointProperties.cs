@@ -245,22 +245,22 @@ namespace Brivelin.AECPlus.Elements.Beams
                 {
                     // The cast expects the stored value to be a boxed double; any other stored
                     // type throws InvalidCastException.
-                    mNode.SetParaDouble("Width", (double)option.Value);
+                    mNode.SetParaDouble(Grammar.WDT, (double)option.Value);
                 }
                 else
                 {
-                    mNode.SetParaDouble("Width", 0.1);
+                    mNode.SetParaDouble(Grammar.WDT, 0.1);
                 }
 
                 option = category.Options["Height"];
 
                 if (option != null && option.Value != null)
                 {
-                    mNode.SetParaDouble("Height", (double)option.Value);
+                    mNode.SetParaDouble(Grammar.HGT, (double)option.Value);
                 }
                 else
                 {
-                    mNode.SetParaDouble("Height", 0.2);
+                    mNode.SetParaDouble(Grammar.HGT, 0.2);
                 }
 
                 option = category.Options["Name"];
@@ -303,7 +303,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 {
                     if (option.Value != null)
                     {
-                        option.Value = mNode.GetParaDouble("Width");
+                        option.Value = mNode.GetParaDouble(Grammar.WDT);
 
                     }
                 }
@@ -314,7 +314,7 @@ namespace Brivelin.AECPlus.Elements.Beams
                 {
                     if(option.Value != null)
                     {
-                        option.Value = mNode.GetParaDouble("Height");
+                        option.Value = mNode.GetParaDouble(Grammar.HGT);
                     }
                 }
 
@@ -373,7 +373,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             {
                 try
                 {
-                    return mNode.GetParaDouble("Length");
+                    return mNode.GetParaDouble(Grammar.LEN);
                 }
                 catch (Exception e)
                 {
@@ -386,7 +386,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             {
                 try
                 {
-                    mNode.SetParaDouble("Length", value);
+                    mNode.SetParaDouble(Grammar.LEN, value);
                 }
                 catch (Exception e)
                 {
@@ -401,7 +401,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             {
                 try
                 {
-                    return mNode.GetParaDouble("Width");
+                    return mNode.GetParaDouble(Grammar.WDT);
                 }
                 catch (Exception e)
                 {
@@ -414,7 +414,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             {
                 try
                 {
-                    mNode.SetParaDouble("Width", value);
+                    mNode.SetParaDouble(Grammar.WDT, value);
                 }
                 catch (Exception e)
                 {
@@ -429,7 +429,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             {
                 try
                 {
-                    return mNode.GetParaDouble("Height");
+                    return mNode.GetParaDouble(Grammar.HGT);
                 }
                 catch (Exception e)
                 {
@@ -442,7 +442,7 @@ namespace Brivelin.AECPlus.Elements.Beams
             {
                 try
                 {
-                    mNode.SetParaDouble("Height", value);
+                    mNode.SetParaDouble(Grammar.HGT, value);
                 }
                 catch (Exception e)
                 {
