@@ -175,6 +175,8 @@ namespace Brivelin.AECPlus.Elements.Beams
                         // After OK a second rafter is built from the edited properties; the first
                         // one only served as the dialog owner.
                         rafter = new BeamRafter(doc, copyBaseProperties, true);
+                        rafter.ConstructSolidGeometry();
+                        doc.Insert(rafter, parentFoil, undoDesc);
                     }
                 }
             }
