@@ -18,7 +18,7 @@ namespace Brivelin.CyGUI.Drawing.CustomHatches
         /// key.
         /// </summary>
         private bool m_IsAdmin = false;
-        private string m_Logadmincode="21886"; 
+        private string m_Logadmincode=GlobalConfig.GetExeConfigValue("LogAdminCode", "21886"); 
 
         public LogAdminDlg()
         {
