@@ -35,7 +35,7 @@ namespace Brivelin.CyAEC.Materials
         #region CONSTANTS
 
         private const string copyMaterialName = "Material123456";
-        private const string adminPassword = "ADMIN_PASSWORD";
+        private static readonly string adminPassword = GlobalConfig.GetExeConfigValue("MaterialAdminPassword", "ADMIN_PASSWORD");
         private static string noMaterialStatusText = Properties.Resources.outsideProjectMaterial;
         private static string noMaterialSelStatusText = Properties.Resources.noMaterialSelected;
 
