@@ -1,3 +1,5 @@
+using System.IO;
+using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.OpeningConstruction;
 using Brivelin.CyAEC.Elements.Openings;
@@ -6,6 +8,7 @@ using Brivelin.CyCore;
 using Brivelin.CyCore.Collections;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Geo3D;
+using Brivelin.PrilaZo.IO;
 using Xunit;
 
 namespace Brivelin.CyAEC.Tests
@@ -92,6 +95,39 @@ namespace Brivelin.CyAEC.Tests
             Assert.True(copy.IsDoor);
             Assert.Equal(0.9, copy.Width);
             Assert.Equal(2.1, copy.Height);
+        }
+
+        [System.Serializable]
+        public class Stranger
+        {
+            public static bool Made;
+
+            [System.Runtime.Serialization.OnDeserialized]
+            private void Deserialized(System.Runtime.Serialization.StreamingContext context) { Made = true; }
+        }
+
+        [Fact]
+        public void AnOpeningChunkReadsItsContoursBackAndMakesNoOtherType()
+        {
+            BaseOpeningContour contour = new BaseOpeningContour();
+            contour.AddRect(1, 2);
+            contour.Depth = 0.3;
+            BaseOpeningContourList contours = new BaseOpeningContourList();
+            contours.Add(contour);
+            BaseOpeningContourList read = BaseOpening.ReadOpeningChunk(BaseOpening.WriteOpeningChunk(contours));
+            Assert.Equal(2, read[0].GetPolygon().Area, 6);
+            Assert.Equal(0.3, read[0].Depth);
+
+            // the chunk's layout (type name, length, formatter bytes) around another serializable object
+            MemoryStream other = new MemoryStream();
+            Brivelin.PrilaZo.Serialization.Util.DefaultFormatter.Serialize(other, new Stranger());
+            MemoryStream content = new MemoryStream();
+            BinaryWriter writer = new BinaryWriter(content);
+            writer.Write(typeof(BaseOpeningContourList).AssemblyQualifiedName);
+            writer.Write((int)other.Length);
+            writer.Write(other.ToArray());
+            Assert.Null(BaseOpening.ReadOpeningChunk(new FileChunk(BrivelinChunkIDs.CYG_CHUNK_ID_OPENING, content.ToArray())));
+            Assert.False(Stranger.Made);
         }
     }
 }

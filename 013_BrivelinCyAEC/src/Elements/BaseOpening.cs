@@ -2,6 +2,8 @@ using System;
 using System.ComponentModel;
 using System.IO;
 using System.Runtime.Serialization;
+using System.Runtime.Serialization.Formatters;
+using System.Runtime.Serialization.Formatters.Binary;
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Elements.Openings;
 using Brivelin.CyAEC.Elements.Wall;
@@ -1526,7 +1528,7 @@ namespace Brivelin.CyAEC.Elements
 				string assemblyQualifiedClassName = reader.ReadString();           
 					int chunkContentSize = reader.ReadInt32();										
 					MemoryStream chunkContentStream = new MemoryStream(reader.ReadBytes(chunkContentSize));
-				contours = (BaseOpeningContourList) CyUtil.Serialization.Util.DefaultFormatter.Deserialize(chunkContentStream);				
+				contours = (BaseOpeningContourList) OpeningChunkBinder.Formatter.Deserialize(chunkContentStream);				
 				chunkContentStream.Close();
 			}
 			catch(Exception ex)
@@ -1626,7 +1628,7 @@ namespace Brivelin.CyAEC.Elements
 				string assemblyQualifiedClassName = reader.ReadString();           
 					int chunkContentSize = reader.ReadInt32();							
 					MemoryStream chunkContentStream = new MemoryStream(reader.ReadBytes(chunkContentSize));					
-				contour = (BaseOpeningElementContour) CyUtil.Serialization.Util.DefaultFormatter.Deserialize(chunkContentStream);				
+				contour = (BaseOpeningElementContour) OpeningChunkBinder.Formatter.Deserialize(chunkContentStream);				
 				chunkContentStream.Close();
 			}
 			catch(Exception ex)
@@ -1671,6 +1673,35 @@ namespace Brivelin.CyAEC.Elements
 				Logging.Log(null , AECStrings.CY_EXCEPTIONNOTGENERATE_OPENINGELEMENT , ex.ToString() , LoggingType.Error);
 			}
 			return fileChunk;
+		}
+		/// <summary>
+		/// Resolves types as the default formatter does, but admits only what the opening chunks
+		/// hold: the contour list and contours with their enums, and the CyMath geometry of the
+		/// paths. Any other type stops the read.
+		/// </summary>
+		private sealed class OpeningChunkBinder : SerializationBinder
+		{
+			internal static IFormatter Formatter
+			{
+				get
+				{
+					BinaryFormatter formatter = new BinaryFormatter(null, CyUtil.Serialization.Util.DefaultFormatter.Context);
+					formatter.AssemblyFormat = FormatterAssemblyStyle.Simple;
+					formatter.Binder = new OpeningChunkBinder();
+					return formatter;
+				}
+			}
+
+			public override Type BindToType(string assemblyName, string typeName)
+			{
+				Type type = new DefaultSerializationBinder().BindToType(assemblyName, typeName);
+				if(type != null && (type.Assembly == typeof(Path2).Assembly || type == typeof(BaseOpeningContourList) || type.DeclaringType == typeof(BaseOpeningContourList)
+					|| type == typeof(BaseOpeningContour) || type == typeof(BaseOpeningElementContour) || type == typeof(OpeningContourDirectionType) || type == typeof(BaseOpeningObject.OpeningObjectType)))
+				{
+					return type;
+				}
+				throw new SerializationException(typeName + ", " + assemblyName);
+			}
 		}
 		#endregion
         public double GetArea(params object[] options)
