@@ -237,5 +237,35 @@ namespace Brivelin.MeltaBex.Tests
                 Assert.Equal(1.0, texel.a, 6);
             }
         }
+
+        [Serializable]
+        public class Stranger
+        {
+            public static bool Made;
+
+            [System.Runtime.Serialization.OnDeserialized]
+            private void Deserialized(System.Runtime.Serialization.StreamingContext context) { Made = true; }
+        }
+
+        [Fact]
+        public void InfoChunkReadsItsInfoBackAndMakesNoOtherType()
+        {
+            CygFileInfo info = new CygFileInfo(CygObjectType.Window);
+            info.Product = "Acme";
+            info.ToolTipImage = new Bitmap(2, 2);
+            CygFileInfo read = CygFile.DecodeInfoChunk(CygFile.CreateInfoChunk(info));
+            Assert.Equal("Acme", read.Product);
+            Assert.Equal(2, read.ToolTipImage.Width);
+
+            // the chunk's layout (length, formatter bytes) around another serializable object
+            MemoryStream other = new MemoryStream();
+            Brivelin.PrilaZo.Serialization.Util.DefaultFormatter.Serialize(other, new Stranger());
+            MemoryStream content = new MemoryStream();
+            BinaryWriter writer = new BinaryWriter(content);
+            writer.Write((int)other.Length);
+            writer.Write(other.ToArray());
+            Assert.Null(CygFile.DecodeInfoChunk(new FileChunk(BrivelinChunkIDs.CYG_CHUNK_ID_INFO, content.ToArray())));
+            Assert.False(Stranger.Made);
+        }
     }
 }

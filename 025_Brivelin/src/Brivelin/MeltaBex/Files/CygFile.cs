@@ -1,5 +1,10 @@
 using System;
+using System.Collections.Generic;
+using System.Drawing;
 using System.IO;
+using System.Runtime.Serialization;
+using System.Runtime.Serialization.Formatters;
+using System.Runtime.Serialization.Formatters.Binary;
 using System.Text;
 using Tao.OpenGl;
 
@@ -2161,7 +2166,7 @@ namespace Brivelin.MeltaBex.Files
 
 
                 // Deserialize it...
-                CygFileInfo stuff = (CygFileInfo) Brivelin.PrilaZo.Serialization.Util.DefaultFormatter.Deserialize(info);
+                CygFileInfo stuff = (CygFileInfo) InfoChunkBinder.Formatter.Deserialize(info);
                 info.Close();
 
 
@@ -2176,6 +2181,37 @@ namespace Brivelin.MeltaBex.Files
                 Logging.Log(null, "Failed to load the object informational header due to \"{0}\".", error.Message, LoggingType.Debug);
                 theChunk.Close();
                 return null;
+            }
+        }
+
+
+        /// <summary>
+        /// Resolves types as the default formatter does, but admits only what an info chunk holds:
+        /// the info with its object type, its per-language texts and its tooltip image. Any other
+        /// type stops the read.
+        /// </summary>
+        private sealed class InfoChunkBinder : SerializationBinder
+        {
+            internal static IFormatter Formatter
+            {
+                get
+                {
+                    BinaryFormatter formatter = new BinaryFormatter(null, Brivelin.PrilaZo.Serialization.Util.DefaultFormatter.Context);
+                    formatter.AssemblyFormat = FormatterAssemblyStyle.Simple;
+                    formatter.Binder = new InfoChunkBinder();
+                    return formatter;
+                }
+            }
+
+            public override Type BindToType(string assemblyName, string typeName)
+            {
+                Type type = new Brivelin.PrilaZo.Serialization.DefaultSerializationBinder().BindToType(assemblyName, typeName);
+                if (type != null && (type == typeof(CygFileInfo) || type == typeof(CygObjectType) || type == typeof(Dictionary<int, string>)
+                    || type == typeof(KeyValuePair<int, string>) || type == EqualityComparer<int>.Default.GetType() || typeof(Image).IsAssignableFrom(type)))
+                {
+                    return type;
+                }
+                throw new SerializationException(typeName + ", " + assemblyName);
             }
         }
 
