@@ -1056,8 +1056,8 @@ namespace Brivelin.AECPlus.BatiRoof
 
 		/// <summary>
 		/// Draws the second roof layer by temporarily turning off the double roof and using the
-		/// double-roof height as rafter height. Both are restored only when it succeeds. An early
-		/// false return leaves WithDoubleRoof false and the rafter height changed.
+		/// double-roof height as rafter height. Both are restored as soon as the rafter outline is
+		/// built, so an early false return leaves them unchanged.
 		/// </summary>
 		public virtual bool CreateDoubleRoofView(double dPos, bool bMirrow, Poly2 poly, double deltaOverhang, Crease oppositeCrease)
 		{
@@ -1077,6 +1077,8 @@ namespace Brivelin.AECPlus.BatiRoof
 
 			// Built unmirrored at dPos 0; mirroring is done once at the end.
 			bool bRet = CreateRafterView(0.0, false, poly, deltaOverhang, oppositeCrease);
+			mWithDoubleRoof = true;
+			Rafter.Height = oldHeight;
 
 			Vector2 vDoubCR_3 = new Vector2(poly.Points[poly.Points.Count - 1]);
 			Vector2 vDoubCR_2 = new Vector2(poly.Points[poly.Points.Count - 2]);
@@ -1112,8 +1114,6 @@ namespace Brivelin.AECPlus.BatiRoof
 			double vertHeight = GetVertWood(mDoubleRoofDistance+mDoubleRoofHeight);
 			foreach(Vector2 v in poly.Points)
 				v.y += vertHeight;
-			mWithDoubleRoof = true;
-			Rafter.Height = oldHeight;
 			PairMath.MirroringHor(bMirrow, dPos, poly);
 			return true;
 		}
