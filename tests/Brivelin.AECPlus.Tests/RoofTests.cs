@@ -363,6 +363,20 @@ namespace Brivelin.AECPlus.Tests
         }
 
         [Fact]
+        public void AHalfTileOnTheRightEndsTheTileAxesAtTheRightFixedEdge()
+        {
+            // a 5 m area with the default fixed edges 0.26 and 0.29: the half tile's outer edge is
+            // the last axis, half a tile beyond the last full tile's
+            RoofTileSeperateProperties props = new RoofTileSeperateProperties();
+            props.AreaLength = 5.0;
+            props.HalfTile = true;
+            DoubleCollection dists = props.GetAxisDists();
+
+            Assert.Equal(4.71, dists[dists.Count - 1].Value, 9);
+            Assert.Equal(4.71 - props.WidthHalf, dists[dists.Count - 2].Value, 9);
+        }
+
+        [Fact]
         public void BeamSeparationDataCopiesBeforeAnySeparation()
         {
             BeamSeperateProperties copy = new BeamSeperateProperties();

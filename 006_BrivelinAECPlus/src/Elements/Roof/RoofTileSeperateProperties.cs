@@ -475,15 +475,15 @@ namespace Brivelin.AECPlus.Elements.Roof
                 for (int i = 1; i < partsCounta; i++)
                     dists.Add(startPoint + i * partsWidth);
 
-                // With the half tile on the right, this entry lies beyond endPoint and is added
-                // before it, so the last two entries are not in ascending order.
+                dists.Add(endPoint);
+
+                // With the half tile on the right, its outer edge is the original end point, so
+                // the list ends at the fixed edge.
                 if (HalfTile)
                 {
                     if (!HTileSideLeft)
                         dists.Add(endPoint + mWidthHalf);
                 }
-
-                dists.Add(endPoint);
 
                 return dists;
             }
