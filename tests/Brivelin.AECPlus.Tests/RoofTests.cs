@@ -377,6 +377,14 @@ namespace Brivelin.AECPlus.Tests
         }
 
         [Fact]
+        public void ADormerWithoutSectionsOfItsOwnGivesItsTemplateSections()
+        {
+            DormerShapeProperties props = new DormerShapeProperties(CyAEC.Elements.Roof.eDormerTypes.Gable);
+
+            Assert.Same(props.TemplateRoofSections, props.RoofSections);
+        }
+
+        [Fact]
         public void BeamSeparationDataCopiesBeforeAnySeparation()
         {
             BeamSeperateProperties copy = new BeamSeperateProperties();

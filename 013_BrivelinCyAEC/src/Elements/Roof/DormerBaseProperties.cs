@@ -465,7 +465,7 @@ namespace Brivelin.CyAEC.Elements.Roof
 
 		public RoofSectionList TemplateRoofSections 
 		{
-			get { return RoofSections; }
+			get { return base.RoofSections; }
 		}
 
 		public RoofStyleProperties ParentRoofProperties 
