@@ -107,9 +107,9 @@ namespace Brivelin.AECPlus.Elements.Roof
                 // Reset on every dialog opening, so a roof copy from an earlier dialog is never
                 // reused.
                 this.tempClondedRoof = null;
-                // The roof is copied only when there are no template sections. The copy is taken
+                // The roof is copied only when there are template sections. The copy is taken
                 // before CreateSectionsFromTemplate changes the tree, so it holds the prior state.
-                if (this.DormerProperties.TemplateRoofSections == null || !(this.DormerProperties.TemplateRoofSections.Count > 0))
+                if (this.DormerProperties.TemplateRoofSections != null && this.DormerProperties.TemplateRoofSections.Count > 0)
                 {
                     BaseRoofShape baseRoofShape = base.FindParent(typeof(BaseRoofShape)) as BaseRoofShape;
                     if (baseRoofShape != null)
