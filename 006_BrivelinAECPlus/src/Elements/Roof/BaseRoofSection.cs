@@ -102,8 +102,8 @@ namespace Brivelin.AECPlus.Elements.Roof
 					ss.InferiorPurlin.PlumbDis = plumbDis;
 					ss.RidgePurlin.PlumbDis = plumbDis;
 
-					// Once set, makeCB stays true, so the first crease that qualifies and every
-					// crease after it in the list gets a collar beam.
+					// Once set, makeCB stays true, so only the first crease that qualifies gets a
+					// collar beam; every crease after it starts above that one.
 					bool makeCB = false;
 					for(int i=0;i<ss.RoofCreases.Count;i++)
 					{
