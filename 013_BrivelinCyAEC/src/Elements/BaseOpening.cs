@@ -2,8 +2,6 @@ using System;
 using System.ComponentModel;
 using System.IO;
 using System.Runtime.Serialization;
-using System.Runtime.Serialization.Formatters;
-using System.Runtime.Serialization.Formatters.Binary;
 using Brivelin.CyAEC.Collections;
 using Brivelin.CyAEC.Elements.Openings;
 using Brivelin.CyAEC.Elements.Wall;
@@ -1528,7 +1526,7 @@ namespace Brivelin.CyAEC.Elements
 				string assemblyQualifiedClassName = reader.ReadString();           
 					int chunkContentSize = reader.ReadInt32();										
 					MemoryStream chunkContentStream = new MemoryStream(reader.ReadBytes(chunkContentSize));
-				contours = (BaseOpeningContourList) OpeningChunkBinder.Formatter.Deserialize(chunkContentStream);				
+				contours = (BaseOpeningContourList) CyUtil.Serialization.Util.CreateFormatter(new OpeningChunkBinder()).Deserialize(chunkContentStream);				
 				chunkContentStream.Close();
 			}
 			catch(Exception ex)
@@ -1628,7 +1626,7 @@ namespace Brivelin.CyAEC.Elements
 				string assemblyQualifiedClassName = reader.ReadString();           
 					int chunkContentSize = reader.ReadInt32();							
 					MemoryStream chunkContentStream = new MemoryStream(reader.ReadBytes(chunkContentSize));					
-				contour = (BaseOpeningElementContour) OpeningChunkBinder.Formatter.Deserialize(chunkContentStream);				
+				contour = (BaseOpeningElementContour) CyUtil.Serialization.Util.CreateFormatter(new OpeningChunkBinder()).Deserialize(chunkContentStream);				
 				chunkContentStream.Close();
 			}
 			catch(Exception ex)
@@ -1679,22 +1677,11 @@ namespace Brivelin.CyAEC.Elements
 		/// hold: the contour list and contours with their enums, and the CyMath geometry of the
 		/// paths. Any other type stops the read.
 		/// </summary>
-		private sealed class OpeningChunkBinder : SerializationBinder
+		private sealed class OpeningChunkBinder : DefaultSerializationBinder
 		{
-			internal static IFormatter Formatter
-			{
-				get
-				{
-					BinaryFormatter formatter = new BinaryFormatter(null, CyUtil.Serialization.Util.DefaultFormatter.Context);
-					formatter.AssemblyFormat = FormatterAssemblyStyle.Simple;
-					formatter.Binder = new OpeningChunkBinder();
-					return formatter;
-				}
-			}
-
 			public override Type BindToType(string assemblyName, string typeName)
 			{
-				Type type = new DefaultSerializationBinder().BindToType(assemblyName, typeName);
+				Type type = base.BindToType(assemblyName, typeName);
 				if(type != null && (type.Assembly == typeof(Path2).Assembly || type == typeof(BaseOpeningContourList) || type.DeclaringType == typeof(BaseOpeningContourList)
 					|| type == typeof(BaseOpeningContour) || type == typeof(BaseOpeningElementContour) || type == typeof(OpeningContourDirectionType) || type == typeof(BaseOpeningObject.OpeningObjectType)))
 				{

@@ -35,6 +35,18 @@ namespace Brivelin.PrilaZo.Serialization
 		}
 
 		/// <summary>
+		/// A formatter set up as DefaultFormatter and sharing its context, whose binder decides
+		/// which types a read may make.
+		/// </summary>
+		public	static IFormatter	CreateFormatter(SerializationBinder binder)
+		{
+			BinaryFormatter formatter = new BinaryFormatter(null, DefaultFormatter.Context);
+			formatter.AssemblyFormat = System.Runtime.Serialization.Formatters.FormatterAssemblyStyle.Simple;
+			formatter.Binder = binder;
+			return formatter;
+		}
+
+		/// <summary>
 		/// Returns a string containing the full name of a Type you give it and the name of its assembly
 		/// (the full assembly name is kept only for System assemblies.)
 		/// </summary>

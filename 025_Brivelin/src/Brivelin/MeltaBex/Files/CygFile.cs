@@ -3,8 +3,6 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.IO;
 using System.Runtime.Serialization;
-using System.Runtime.Serialization.Formatters;
-using System.Runtime.Serialization.Formatters.Binary;
 using System.Text;
 using Tao.OpenGl;
 
@@ -2166,7 +2164,7 @@ namespace Brivelin.MeltaBex.Files
 
 
                 // Deserialize it...
-                CygFileInfo stuff = (CygFileInfo) InfoChunkBinder.Formatter.Deserialize(info);
+                CygFileInfo stuff = (CygFileInfo) Brivelin.PrilaZo.Serialization.Util.CreateFormatter(new InfoChunkBinder()).Deserialize(info);
                 info.Close();
 
 
@@ -2190,22 +2188,11 @@ namespace Brivelin.MeltaBex.Files
         /// the info with its object type, its per-language texts and its tooltip image. Any other
         /// type stops the read.
         /// </summary>
-        private sealed class InfoChunkBinder : SerializationBinder
+        private sealed class InfoChunkBinder : Brivelin.PrilaZo.Serialization.DefaultSerializationBinder
         {
-            internal static IFormatter Formatter
-            {
-                get
-                {
-                    BinaryFormatter formatter = new BinaryFormatter(null, Brivelin.PrilaZo.Serialization.Util.DefaultFormatter.Context);
-                    formatter.AssemblyFormat = FormatterAssemblyStyle.Simple;
-                    formatter.Binder = new InfoChunkBinder();
-                    return formatter;
-                }
-            }
-
             public override Type BindToType(string assemblyName, string typeName)
             {
-                Type type = new Brivelin.PrilaZo.Serialization.DefaultSerializationBinder().BindToType(assemblyName, typeName);
+                Type type = base.BindToType(assemblyName, typeName);
                 if (type != null && (type == typeof(CygFileInfo) || type == typeof(CygObjectType) || type == typeof(Dictionary<int, string>)
                     || type == typeof(KeyValuePair<int, string>) || type == EqualityComparer<int>.Default.GetType() || typeof(Image).IsAssignableFrom(type)))
                 {
