@@ -4,6 +4,7 @@ using Brivelin.CyCore.Graphics2D;
 using Brivelin.CyCore.Guides;
 using Brivelin.CyCore.Measurement;
 using Brivelin.CyCore.Sections;
+using Brivelin.CyCore.Tools;
 using Brivelin.CyCore.UndoRedo;
 using Brivelin.CyMath;
 using Brivelin.CyMath.Collections;
@@ -247,6 +248,20 @@ namespace Brivelin.CyCore.Tests
             Assert.Equal(0.0, a.StartPoint.y, 9);
             Assert.Equal(0.0, b.StartPoint.x, 9);
             Assert.Equal(5.0, b.StartPoint.y, 9);
+        }
+
+        /// <summary>An axis locked in the move tool and unlocked again frees it for the selected objects.</summary>
+        [Fact]
+        public void AnUnlockedAxisNoLongerHoldsTheMovedObjects()
+        {
+            doc.SelectObject(AddLine(new Vector3(0, 0, 0), new Vector3(2, 0, 0)), true);
+            var tool = new ToolMove(doc, foil, true, false, false);
+            tool.DisableX = true;
+            tool.DisableX = false;
+
+            var axis = (ToolConstraintAxis)tool.MultiSelection[0].ToolConstraintStack.Peek(typeof(ToolConstraintAxis));
+            Vector3 point = null;
+            Assert.False(axis.ConstrainPoint(tool, ref point));
         }
 
         /// <summary>A hidden foil that is deleted does not come back into the view at the next visibility change.</summary>

@@ -401,12 +401,7 @@ namespace Brivelin.CyCore.Tools
                         ToolConstraintAxis axis = current.ToolConstraintStack.Peek(typeof(ToolConstraintAxis)) as ToolConstraintAxis;
                         if (axis != null)
                         {
-                            // An existing axis constraint is only reset while some axis is locked;
-                            // after every lock is cleared it keeps its last state.
-                            if (this.disableX || (this.disableY || this.disableZ))
-                            {
-                                axis.Reset(this.disableX, this.disableY, this.disableZ);
-                            }
+                            axis.Reset(this.disableX, this.disableY, this.disableZ);
                         }
                         else
                         {
