@@ -179,13 +179,13 @@ namespace Brivelin.CyCore.Quantities
 
             if (dissect)
             {
-                // Without dissection the result list stays null, and BuildFormula then leaves the
-                // formula empty.
                 _result = solid.Dissect (FormulaCreator.DissectionSettings);
             }
             else
             {
-                _result = null;
+                // Without dissection the list holds the solid as its only item.
+                _result = new SolidCollList (1);
+                _result.Add (_solid);
             }
         }
 
@@ -216,7 +216,6 @@ namespace Brivelin.CyCore.Quantities
         /// </summary>
         public SolidCollList Result
         {
-            // Null when the solid was built without dissection.
             get { return this._result; }
         }
 
