@@ -1205,9 +1205,9 @@ namespace Brivelin.CyCore
 			poly3dExes.AddRange (theSolid.FacesPolys ());
 			foreach (CyMath.Plane plane in clippingPlanes)
 			{
-				theyAreInside = false;
 				if (plane == null)
 					continue;
+				theyAreInside = false;
 				foreach (Poly3Ex poly3Ex in poly3dExes)
 				{
 					if (poly3Ex == null)
