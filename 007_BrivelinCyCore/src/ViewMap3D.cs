@@ -2467,11 +2467,16 @@ namespace Brivelin.CyCore
 			// skips the resize.
 			OnSizeChanged( null, null );
 
-			worldView.ShowAll( world, camera );
-			// After ShowAll, a fixed start position and target are set for the camera. This
-			// replaces the framing ShowAll just computed.
-			camera.Position = new Vector3( 3.5, -7.0, 6.0 );
-			camera.Target = new Vector3( 3.0, 3.5, 1.0 );
+			// The camera is framed only by InitViewMap; attaching again after the view was hidden
+			// or rehosted keeps the user's camera.
+			if ( !active )
+			{
+				worldView.ShowAll( world, camera );
+				// After ShowAll, a fixed start position and target are set for the camera. This
+				// replaces the framing ShowAll just computed.
+				camera.Position = new Vector3( 3.5, -7.0, 6.0 );
+				camera.Target = new Vector3( 3.0, 3.5, 1.0 );
+			}
 		}
 		#endregion
 
