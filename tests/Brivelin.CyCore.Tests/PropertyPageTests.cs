@@ -1,7 +1,11 @@
+using Brivelin.CyCore.Collections;
 using Brivelin.CyCore.Editing.Wizards;
 using Brivelin.CyCore.Graphics3D;
 using Brivelin.CyCore.Measuring;
+using Brivelin.CyCore.Settings;
 using Brivelin.CyGUI.Base;
+using System;
+using System.Reflection;
 using Xunit;
 
 namespace Brivelin.CyCore.Tests
@@ -29,6 +33,11 @@ namespace Brivelin.CyCore.Tests
         private class MeasuringPage : MeasuringPropertyPage
         {
             public UpdateDialogDataResult Update(bool fromControls) { return UpdateDialogData(fromControls); }
+        }
+
+        private class SnapPage : SnapSettingsPage
+        {
+            public void Init() { OnInitDialogPage(this, null); }
         }
 
         [Fact]
@@ -68,6 +77,22 @@ namespace Brivelin.CyCore.Tests
                 page.SetDataReference(new MeasuringProperties());
                 Assert.Equal(UpdateDialogDataResult.DialogUpdated, page.Update(false));
             }
+        }
+
+        [Fact]
+        public void SnapPageSelectAllChecksEveryType()
+        {
+            var all = new TypeList();
+            Application.CategoryDict.FillTypeList(all);
+            var data = new SnapSettings();
+            using (var page = new SnapPage())
+            {
+                page.SetDataReference(data);
+                page.Init();
+                var button = page.Controls.Find("selectAllButton", true)[0];
+                typeof(System.Windows.Forms.Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(button, new object[] { EventArgs.Empty });
+            }
+            Assert.Equal(all.Count, data.SnapableObjects.Count);
         }
     }
 }

@@ -173,7 +173,7 @@ namespace Brivelin.CyCore.Settings
                 "selectAllButton";
             
             this.selectAllButton.Click 
-                += new System.EventHandler(this.deselectAllButton_Click);
+                += new System.EventHandler(this.selectAllButton_Click);
 
             // invertSelButton
             resources.ApplyResources(
@@ -195,7 +195,7 @@ namespace Brivelin.CyCore.Settings
                 "deselectAllButton";
             
             this.deselectAllButton.Click 
-                += new System.EventHandler(this.selectAllButton_Click);
+                += new System.EventHandler(this.deselectAllButton_Click);
 
             // enabledCheckBox
             this.enabledCheckBox.Checked = true;

@@ -64,8 +64,7 @@ namespace Brivelin.CyCore.Settings
 
         #region Event handling
         /// <summary>
-        /// Note the wiring in InitializeComponent: this handler is attached to deselectAllButton,
-        /// and deselectAllButton_Click to selectAllButton.
+        /// Checks all categories.
         /// </summary>
         private void selectAllButton_Click(object sender, EventArgs e)
         {
