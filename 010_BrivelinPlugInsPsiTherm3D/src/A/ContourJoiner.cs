@@ -71,11 +71,12 @@ namespace A
 				poly2.Closed = false;
 				if(poly2.Points.Count > 2)
 				{
-					// A piece of three or more points whose ends already meet is dropped without
-					// going into closedPolys.
+					// A piece of three or more points whose ends already meet is closed as it is
+					// and goes into closedPolys without joining.
 					if(poly2.Points[0].GetDistanceTo(poly2.Points[poly2.Points.Count - 1]) < Tolerance)
 					{
 						poly2.Closed = true;
+						closedPolys.Add(poly2);
 						list.Remove(list[0]);
 						continue;
 					}
