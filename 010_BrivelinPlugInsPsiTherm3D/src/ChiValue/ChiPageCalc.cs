@@ -106,7 +106,7 @@ namespace Brivelin.PlugIns.PsiTherm3D.ChiValue
                         // Heat flow per kelvin, for example 12 W / 20 K = 0.6 W/K.
                         double meshedPsiH = meshedPsiHInside / maxDeltaT;
                         double sumL = chi.PsiValues.Sum;
-                        double sumH = chi.PsiValues.Sum;
+                        double sumH = chi.UValues.Sum;
                         // Point value: the per-kelvin total minus both sums, for example 0.6 - 0.2
                         // - 0.2 = 0.2 W/K.
                         double psi = meshedPsiH - sumL - sumH;
