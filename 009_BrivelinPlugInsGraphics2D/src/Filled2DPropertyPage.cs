@@ -164,9 +164,9 @@ namespace Brivelin.PlugIns.Graphics2D
 			RectangleF clientRect = drawingPreview.ClientRectangle;
 			Brush brush = null;
 
-			// An invisible fill style still gets a brush built for the client rectangle, so the
-			// preview area is painted too.
-			if (fillProps.FillProperties.FillStyle != FillStyle.Empty)
+			// Visible fill styles get a brush built for the client rectangle, so gradients and
+			// custom hatches fit the preview; the invisible style gets no brush and no fill.
+			if (fillProps.FillProperties.FillStyle == FillStyle.Empty)
 				brush = fillProps.FillProperties.CreateBrush();
 			else
 				brush = fillProps.FillProperties.CreateBrush(Rectangle.Ceiling(clientRect));

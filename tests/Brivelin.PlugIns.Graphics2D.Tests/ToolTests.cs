@@ -435,6 +435,41 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             Assert.Equal(linesAcrossColumn, lines);
         }
 
+        /// <summary>The preview of a rectangle's fill page with a custom hatch (lines 4 mm apart, 15 pixels) in black
+        /// shows the hatch's lines with white between them, not a black fill.</summary>
+        [Fact]
+        public void TheFillPagesPreviewShowsACustomHatchAsItsLines()
+        {
+            Filled2DProperties props = new Filled2DProperties(typeof(BaseRect), 0, Filled2DType.Rect);
+            Brivelin.CyGUI.Drawing.CustomHatches.CustomHatch hatch = new Brivelin.CyGUI.Drawing.CustomHatches.CustomHatch { Name = "Lines" };
+            hatch.CHatchDesignList[0].CHatchLineList[0].BCreate = true;
+            hatch.CHatchDesignList[0].CHatchLineList[0].DDistance = 0.004;
+            props.FillProps.FillStyle = Brivelin.CyGUI.Drawing.FillStyle.CustomHatch;
+            props.FillProps.FillColor = System.Drawing.Color.Black;
+            props.FillProps.CHatch = hatch;
+            Filled2DPropertyPage page = new Filled2DPropertyPage();
+            page.SetDataReference(props);
+            BindingFlags own = BindingFlags.Instance | BindingFlags.NonPublic;
+            ((Brivelin.CyGUI.Drawing.FillPropertiesPreview)typeof(Filled2DPropertyPage).GetField("fillProps", own).GetValue(page)).FillProperties = props.FillProps;
+            ((Brivelin.CyGUI.Drawing.LinePropertiesPreview)typeof(Filled2DPropertyPage).GetField("lineProps", own).GetValue(page)).LineProperties = props.LineProps;
+            System.Windows.Forms.Panel preview = (System.Windows.Forms.Panel)typeof(Filled2DPropertyPage).GetField("drawingPreview", own).GetValue(page);
+            preview.BorderStyle = System.Windows.Forms.BorderStyle.None;
+            preview.Size = new System.Drawing.Size(200, 120);
+
+            System.Drawing.Bitmap drawn = new System.Drawing.Bitmap(200, 120);
+            using (System.Drawing.Graphics g = System.Drawing.Graphics.FromImage(drawn))
+            {
+                g.Clear(System.Drawing.Color.White);
+                typeof(Filled2DPropertyPage).GetMethod("OnWindowPaint", own).Invoke(page,
+                    new object[] { preview, new System.Windows.Forms.PaintEventArgs(g, new System.Drawing.Rectangle(0, 0, 200, 120)) });
+            }
+            int white = 0;
+            for (int y = 15; y <= 105; y++)
+                if (drawn.GetPixel(100, y).GetBrightness() > 0.5f)
+                    white++;
+            Assert.InRange(white, 30, 90);
+        }
+
         /// <summary>The insulation rectangle (a side, then the width) draws the insulation over the whole width, not just
         /// the side's line.</summary>
         [Fact]
