@@ -231,18 +231,16 @@ Partial Public Class Form_Zentrale
 
                             ' A project needs a companion file named after the project path plus
                             ' ".zip", which holds the images. Data and images are loaded only when
-                            ' both exist.
+                            ' both exist, and only then do file name and file list take the
+                            ' project, so a later save cannot write over it with nothing loaded.
                             If File.Exists(Argument & ".zip") Then
                                 Daten_Laden(Argument)
                                 Bilder_Laden(Argument & ".zip")
+                                Dateinamen_setzen(Argument)
+                                Dateiliste_ini()
                             Else
                                 MsgBox(MySprache(My.Settings.Meldung_Datensatz_unvollstaendig), MsgBoxStyle.Critical, MySprache(My.Settings.Beschriftung_Dokumentenfehler))
                             End If
-
-                            ' File name and file list are set whether or not the data could be
-                            ' loaded.
-                            Dateinamen_setzen(Argument)
-                            Dateiliste_ini()
 
                     End Select
 
