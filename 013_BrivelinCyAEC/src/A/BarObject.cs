@@ -31,7 +31,7 @@ namespace A
 
 		/// <summary>
 		/// Copy constructor used by both clone paths; the bar reference is shared with the source,
-		/// not copied.
+		/// not copied (Clone then gives the copy its own bar).
 		/// </summary>
 		public BarObject( BarObject source ) : base (source)
 		{
@@ -134,9 +134,11 @@ namespace A
 		public override object Clone()
 		{
 			BarObject cl = new BarObject( this );
-			// A copy gets a fresh identity, while CloneUndo keeps the same one so undo can match
-			// the original object.
+			// A copy gets a fresh identity and its own bar, while CloneUndo keeps the same ones so
+			// undo can match the original object.
 			cl.objectGuid = Guid.NewGuid();
+			if (bar != null)
+				cl.bar = (Brivelin.CyAEC.Elements.OpeningConstruction.BarBase)bar.Clone();
 			return cl;
 		}
 				
@@ -182,7 +184,7 @@ namespace A
 
 		#region variables
 		private Brivelin.CyAEC.Controls.OpeningConstruction.BarEditorControl barEditor;
-		protected readonly Brivelin.CyAEC.Elements.OpeningConstruction.BarBase bar;
+		protected Brivelin.CyAEC.Elements.OpeningConstruction.BarBase bar;
 		#endregion
 	}
 }
