@@ -151,7 +151,7 @@ namespace Brivelin.CyAEC
 
             // Roofs are rebuilt and cut first, because the beams, ceilings, bearers, walls and
             // spaces after this are clipped against the roof solids it produces.
-            ClipRoofs(env, roofList, false);
+            ClipRoofs(env, roofList, true);
             ClipBearers(env, underBeamList, roofList, true);
             ClipCeilings(env, ceilingList, null, roofList, chimneyList, true);
             strikeThroughObjects(env, bearerList, upstandBeamList, chimneyList, supportObjList, roofList, true, true);
