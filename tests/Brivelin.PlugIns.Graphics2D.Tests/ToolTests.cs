@@ -450,8 +450,7 @@ namespace Brivelin.PlugIns.Graphics2D.Tests
             Filled2DPropertyPage page = new Filled2DPropertyPage();
             page.SetDataReference(props);
             BindingFlags own = BindingFlags.Instance | BindingFlags.NonPublic;
-            ((Brivelin.CyGUI.Drawing.FillPropertiesPreview)typeof(Filled2DPropertyPage).GetField("fillProps", own).GetValue(page)).FillProperties = props.FillProps;
-            ((Brivelin.CyGUI.Drawing.LinePropertiesPreview)typeof(Filled2DPropertyPage).GetField("lineProps", own).GetValue(page)).LineProperties = props.LineProps;
+            typeof(Filled2DPropertyPage).GetMethod("OnInitDialogPage", own).Invoke(page, new object[] { page, null });
             System.Windows.Forms.Panel preview = (System.Windows.Forms.Panel)typeof(Filled2DPropertyPage).GetField("drawingPreview", own).GetValue(page);
             preview.BorderStyle = System.Windows.Forms.BorderStyle.None;
             preview.Size = new System.Drawing.Size(200, 120);
