@@ -1,6 +1,7 @@
 using System;
 using Brivelin.CyAEC.Materials;
 using Brivelin.PrilaZo.IO;
+using Brivelin.CyGUI.Base;
 using Xunit;
 
 namespace Brivelin.CyAEC.Tests
@@ -131,6 +132,22 @@ namespace Brivelin.CyAEC.Tests
             user.Materials.Add(new AECMaterial(new AECMaterialData(@"in\valid")));
 
             Assert.False(database.UserValidation(false));
+        }
+
+        private class MaterialPage : AECMaterialDataPage
+        {
+            public MaterialPage() : base(false) { }
+            public UpdateDialogDataResult Fill() { return UpdateDialogData(false); }
+        }
+
+        [Fact]
+        public void AMaterialPageBuiltAtOnceShowsItsMaterial()
+        {
+            using (MaterialPage page = new MaterialPage())
+            {
+                page.SetDataReference(new AECMaterialData("brick"));
+                Assert.Equal(UpdateDialogDataResult.controlsUpdated, page.Fill());
+            }
         }
     }
 }

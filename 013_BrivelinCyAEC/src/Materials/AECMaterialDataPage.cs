@@ -79,9 +79,6 @@ namespace Brivelin.CyAEC.Materials
 		public AECMaterialDataPage()
 			: this(false)
 		{
-			// The chained constructor runs first with preInitialize false, so PostInitialize is
-			// called before InitializeComponent.
-			InitializeComponent();
 		}
 		
 		/// <summary>
@@ -109,13 +106,12 @@ namespace Brivelin.CyAEC.Materials
 		}
 
 		/// <summary>
-		/// A pre-initialized page (AddDialogPages) builds its controls when the dialog first shows it.
+		/// Builds the controls; a pre-initialized page (AddDialogPages) does so when the dialog first shows it.
 		/// </summary>
 		public override void PostInitialize()
 		{
-			bool wasPreInitialized = preInitialized;
 			base.PostInitialize();
-			if (wasPreInitialized) InitializeComponent();
+			InitializeComponent();
 		}
 
 		#endregion
