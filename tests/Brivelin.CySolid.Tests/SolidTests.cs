@@ -88,5 +88,17 @@ namespace Brivelin.CySolid.Tests
             Assert.Equal(2, Solid.UnionSplitt(a, apart).Count);
             Assert.Equal(4, (a - a.Translated(1, 0, 0)).Volume(), 6);
         }
+
+        [Fact]
+        public void DissectCutsAtEverySplitPositionOfAnAxis()
+        {
+            // Steps of height 1, 2 and 3 along X: the cuts at x = 1 and x = 2 leave only boxes,
+            // so no piece needs a further pass, which MinDissectionVolume here would refuse.
+            Solid stairs = Solid.CreateBox(new Vector3(1, 1, 1)) + Solid.CreateBox(new Vector3(1, 1, 2)).Translated(1, 0, 0)
+                + Solid.CreateBox(new Vector3(1, 1, 3)).Translated(2, 0, 0);
+            var parts = stairs.Dissect(new DissectionSettings { MinDissectionVolume = 4 });
+            Assert.Equal(3, parts.Count);
+            foreach (Solid part in parts) Assert.True(part.IsPrimitve);
+        }
     }
 }

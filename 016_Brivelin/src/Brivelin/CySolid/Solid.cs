@@ -3040,6 +3040,7 @@ namespace Brivelin.CySolid
 								// of scope. The uppr instance itself is never added to the result
 								// on this path.
 								toSplit = (Solid)uppr.Clone();
+								vol = uppV;
 							}
 							else
 							{
