@@ -3,6 +3,7 @@ using System.Globalization;
 using System.Threading;
 using Brivelin.CyMath;
 using Brivelin.CyNcStruct;
+using Brivelin.CyNcStruct.Lib3D;
 using Xunit;
 
 namespace Brivelin.CyNcStruct.Tests
@@ -73,6 +74,23 @@ namespace Brivelin.CyNcStruct.Tests
 
             string comment = "";
             Assert.False(node.Attributes.GetValue("Comment", ref comment));
+        }
+
+        // Sorting by origin x returns the rays in a new order and leaves the input as it was.
+        [Fact]
+        public void SortXLeavesTheInputRaysUnchanged()
+        {
+            RayXYZArray rays = new RayXYZArray();
+            RayXYZ far = new RayXYZ(5, 0, 1, 0);
+            RayXYZ near = new RayXYZ(1, 0, 1, 0);
+            rays.Add(far);
+            rays.Add(near);
+
+            RayXYZArray sorted = RayXYZArray.SortX(rays);
+
+            Assert.Same(near, sorted.Item(0));
+            Assert.Same(far, sorted.Item(1));
+            Assert.Equal(5.0, rays.Item(0).Org.x);
         }
 
         private static double Evaluate(NcNode part, NcNode plank)

@@ -21,9 +21,8 @@ namespace Brivelin.CyNcStruct.Lib3D
 		/// <returns></returns>
 		public static RayXYZArray SortX(RayXYZArray raysIN)
 		{
-			// The result shares the same ray objects as raysIN, and swaps copy values between
-			// them, so sorting also reorders the contents of the input rays; only the list objects
-			// differ.
+			// The result holds the same ray objects as raysIN in a list of its own; only its list
+			// entries are swapped, so raysIN and its rays stay unchanged.
 			RayXYZArray res = new RayXYZArray();
 			res.AddRange(raysIN);
 			// Shell Sort, from Wikipedia
@@ -35,11 +34,9 @@ namespace Brivelin.CyNcStruct.Lib3D
 				{
 					for(k = j - i; k >= 0 && res.Item(k).Org.x > res.Item(k+i).Org.x; k -= i)
 					{
-						RayXYZ r1 = res.Item(k);
-						RayXYZ r2 = res.Item(k+i);
-						RayXYZ t = new RayXYZ(r1);
-						r1.CopyValuesFrom(r2);
-						r2.CopyValuesFrom(t);
+						RayXYZ t = res.Item(k);
+						res.mRays[k] = res.mRays[k+i];
+						res.mRays[k+i] = t;
 					}
 				}
 			}
