@@ -40,12 +40,10 @@ namespace Brivelin.CyAEC.Model
 		private System.ComponentModel.IContainer components = null;
 
 		/// <summary>
-		/// The chained constructor runs PostInitialize, which already calls InitializeComponent;
-		/// this body then runs InitializeComponent again.
+		/// The chained constructor runs PostInitialize, which builds the controls.
 		/// </summary>
 		public RoomAreaPropertiesPage() : this(false)
 		{
-			InitializeComponent();
 		}
 
 		/// <summary>
