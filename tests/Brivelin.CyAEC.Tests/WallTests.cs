@@ -179,6 +179,17 @@ namespace Brivelin.CyAEC.Tests
         }
 
         [Fact]
+        public void TheWallDialogsPreviewWallCanBeDisposed()
+        {
+            Aec.NewDocument();
+            BaseWallProperties props = new BaseWallProperties(typeof(BaseWall), 0, true);
+            // as the wall dialog builds its preview: a wall with no document
+            props.CreatePreviewObject();
+
+            Assert.Null(Record.Exception(() => ((BaseWall)props.PreviewObject).Dispose()));
+        }
+
+        [Fact]
         public void EachLayerOfAWallLayoutKeepsItsMaterialInTheEnergyStructure()
         {
             BaseLayoutProperties layout = new BaseLayoutProperties(typeof(BaseWall), 0, false);

@@ -404,8 +404,7 @@ namespace Brivelin.CyAEC.Elements
 					{
                         // This unsubscribes the handlers added in the constructors, so the
                         // document no longer keeps the wall reachable.
-                        objectDocument.SelectingBaseObject -= new SelectObjectEventHandler(this.MD_SelectBaseObject);
-                        objectDocument.DeselectingBaseObject -= new SelectObjectEventHandler(this.MD_DeselectBaseObject);
+                        DetachDocumentEvents();
 
 						if (hullSolid != null)
 							hullSolid.Dispose();
