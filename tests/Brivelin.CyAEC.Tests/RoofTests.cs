@@ -1,6 +1,7 @@
 using System.Linq;
 using Brivelin.CyAEC.Elements;
 using Brivelin.CyAEC.Elements.Roof;
+using Brivelin.CyAEC.Elements.Openings;
 using Brivelin.CyAEC.Elements.Layer;
 using Brivelin.CyAEC.Elements.Wall;
 using Brivelin.CyAEC.Model;
@@ -100,6 +101,25 @@ namespace Brivelin.CyAEC.Tests
             Assert.Equal(4.0, roof.Roof.Max.z, 9);
         }
     
+        [Fact]
+        public void ASelectedRoofWindowIsDeleted()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseRoof roof = InsertRoof(doc, story);
+            Transform3D place = new Transform3D();
+            place.Move(new Vector3(5, 2, 0));
+            BaseRoofWindow window = new BaseRoofWindow(doc, roof, place, Vector3.negativeUnitY, new System.Collections.ArrayList { new BaseRoofWindowProperties() }, false);
+            roof.AddChildElement(window, false);
+            doc.Insert(window, story.CurrentFoil, Document.UndoMode.CreateItem);
+
+            doc.SelectObject(window, true);
+            doc.DeleteSelectedObjects();
+
+            Assert.Null(doc.FindBaseObjectByGuid(window.ObjectGuid));
+            Assert.DoesNotContain(window, roof.Children.Cast<object>());
+        }
+
         [Fact]
         public void EditingTheCladdingOfACopiedRoofStyleLeavesTheOriginalAsItWas()
         {

@@ -225,9 +225,8 @@ namespace Brivelin.CyAEC.Elements
 		/// <returns>Whether element is changeable as described.</returns>
 		public override bool IsMutableBy(Modifications modification)
 		{
-			// Delete is listed here as not mutable, and so are split and fill.
+			// Split and fill are listed here as not mutable.
 			return !FlagSet.AnyFlagsSet(modification,
-						Modifications.Delete |
 						Modifications.Split | Modifications.Fill);
 		}
 
