@@ -122,6 +122,20 @@ namespace Brivelin.CyAEC.Tests
         }
 
         [Fact]
+        public void TheRoomsCeilingIsMovedFromItsOwnLevel()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            Aec.InsertRectangle(doc, story, 4, 3);
+            BaseCeiling ceiling = (BaseCeiling)AECManager.GetEnvironment(doc).GetObjects(ObjectSearchScope.GivenObject, story, typeof(BaseCeiling))[0];
+
+            // the point the move tool takes the ceiling by
+            Vector3 origin = ceiling.GetMutationOrigin(Modifications.MoveX | Modifications.MoveY | Modifications.MoveZ);
+            Assert.Equal(story.Level + story.Height - ceiling.Thickness, origin.z, 6);
+            Assert.Equal(2, origin.x, 6);
+        }
+
+        [Fact]
         public void AnUndoCopyOfARoomSolidRebuildsItsSolid()
         {
             Document doc = Aec.NewDocument();

@@ -248,10 +248,9 @@ namespace Brivelin.CyAEC.Elements
 
         public override Vector3 GetMutationOrigin(Modifications modification)
         {
-            // The center is taken from the 3D contour and pushed through the transformation to get
-            // a world position.
-            Vector3 origin = contour3D.GetCenter();
-            origin.Transform(transformation.Matrix);
+            // The center is taken from the contour, which holds world x and y, at the height of the
+            // transformation.
+            Vector3 origin = new Vector3(contour.GetCenter(), transformation.Matrix.Origin.z);
             return origin;
         }
 
