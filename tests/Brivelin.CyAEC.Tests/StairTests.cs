@@ -43,6 +43,23 @@ namespace Brivelin.CyAEC.Tests
                 Assert.Equal(rise, tops[i] - tops[i - 1], 6);
         }
 
+        [Fact]
+        public void AStairsLabelIsNamedAsAStairText()
+        {
+            Document doc = Aec.NewDocument();
+            BStory story = Aec.FirstStorey(doc);
+            BaseStairProperties props = new BaseStairProperties(typeof(BaseStair), 0);
+            props.InputPolygon = new Poly3();
+            props.InputPolygon.Points.Add(new Vector3(0, 0, 0));
+            props.InputPolygon.Points.Add(new Vector3(4, 0, 0));
+            BaseStair stair = new BaseStair(doc, story, props);
+            // as the stair labels itself when its document is loaded
+            BStairText text = new BStairText(doc, stair, Application.ActiveView, new Brivelin.CyCore.Text.TextProperties(typeof(BStairText), 0));
+
+            Assert.Equal("strStairTextSingular", text.GetTypeName(Brivelin.CyGUI.Base.TypeNameCase.Singular));
+            Assert.Equal("strStairTextPlural", text.GetTypeName(Brivelin.CyGUI.Base.TypeNameCase.PluralLast));
+        }
+
         /// <summary>The copy of a stair's settings the stair dialog edits keeps the handrail's wooden flag and staves spacing.</summary>
         [Fact]
         public void ACopyOfTheStairSettingsKeepsTheHandrailsStaves()

@@ -74,7 +74,7 @@ namespace Brivelin.CyAEC.Elements.Stair
 		}
 
         /// <summary>
-        /// Retrieve the "Wall" name depending on the name case index.
+        /// Retrieve the stair text name depending on the name case index.
         /// </summary>
         /// <param name="nameCase"></param>
         /// <returns></returns>
@@ -86,11 +86,11 @@ namespace Brivelin.CyAEC.Elements.Stair
                 default:
                     return base.GetTypeName(nameCase);
                 case TypeNameCase.Singular:
-                    return ResourceHelper.GetString(CyCore.CyCoreStrings.Wall);
+                    return ResourceHelper.GetString("strStairTextSingular");
                 case TypeNameCase.PluralLast:
-                    return ResourceHelper.GetString(CyCore.CyCoreStrings.Walls);
+                    return ResourceHelper.GetString("strStairTextPlural");
                 case TypeNameCase.Reference:
-                    return ResourceHelper.GetString(CyCore.CyCoreStrings.Wall);
+                    return ResourceHelper.GetString("strStairTextSingular");
             }
         }
 		#endregion CyCopyableObject Members
