@@ -29,6 +29,15 @@ namespace Brivelin.CyAEC.Tests
             Assert.Equal(rect.leftBottom.y + rect.Height, hill.HeightPoints.Max(v => v.Position.y), 9);
         }
 
+        [Fact]
+        public void ATerrainAreaIsNamedAsATerrainArea()
+        {
+            Document doc = Aec.NewDocument();
+            BaseTerrainArea area = new BaseTerrainArea(doc);
+
+            Assert.Equal("strTerrainArea", area.GetTypeName(Brivelin.CyGUI.Base.TypeNameCase.CamelCase));
+        }
+
         /// <summary>A height line through evenly rising points rises on its last segment as on its first, one step higher.</summary>
         [Fact]
         public void AStraightHeightLineRisesAlikeOnItsLastSegment()

@@ -84,7 +84,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			switch (nameCase)
 			{
 				case TypeNameCase.CamelCase:
-					return ResourceHelper.GetString("STEEL_WALLBRACKET");
+					return ResourceHelper.GetString("strTerrainArea");
 				default:
 					return (base.GetTypeName(nameCase));
 			}
