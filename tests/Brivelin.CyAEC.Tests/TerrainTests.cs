@@ -38,6 +38,15 @@ namespace Brivelin.CyAEC.Tests
             Assert.Equal("strTerrainArea", area.GetTypeName(Brivelin.CyGUI.Base.TypeNameCase.CamelCase));
         }
 
+        [Fact]
+        public void ABedIsNamedAsATerrainElement()
+        {
+            Document doc = Aec.NewDocument();
+            TerrainElementBed bed = new TerrainElementBed(doc, new TerrainElementBedProperties());
+
+            Assert.Equal("strTerrainElement", bed.GetTypeName(Brivelin.CyGUI.Base.TypeNameCase.CamelCase));
+        }
+
         /// <summary>A height line through evenly rising points rises on its last segment as on its first, one step higher.</summary>
         [Fact]
         public void AStraightHeightLineRisesAlikeOnItsLastSegment()

@@ -87,7 +87,7 @@ namespace Brivelin.CyAEC.Elements.Terrain
 			switch (nameCase)
 			{
 				case TypeNameCase.CamelCase:
-					return ResourceHelper.GetString("STEEL_BEAM");
+					return ResourceHelper.GetString("strTerrainElement");
 				default:
 					return (base.GetTypeName(nameCase));
 			}
