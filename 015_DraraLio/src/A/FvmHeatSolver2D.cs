@@ -330,6 +330,7 @@ namespace A
                     {
                         solver.Reset(count);
                         this.FillRowCoefficients(row, timeStep, solver.Matrix.Lower, solver.Matrix.Diagonal, solver.Matrix.Upper, solver.Rhs);
+                        solver.Solve();
                         for (int x = row.StartI, k = 0; x <= row.EndI; x++, k++)
                         {
                             this.GetCell(x, row.J).PreviousTemperature = solver.Solution[k];
