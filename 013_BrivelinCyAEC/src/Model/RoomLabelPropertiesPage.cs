@@ -24,7 +24,6 @@ namespace Brivelin.CyAEC.Model
 
 		public RoomLabelPropertiesPage() : this(false)
 		{
-			InitializeComponent();
 		}
 
 		public RoomLabelPropertiesPage(bool preInitialize)
