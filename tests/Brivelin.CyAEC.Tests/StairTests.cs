@@ -20,16 +20,22 @@ namespace Brivelin.CyAEC.Tests
             this.aec = aec;
         }
 
+        private static BaseStair StraightStair(Document doc, BStory story, out BaseStairProperties props)
+        {
+            props = new BaseStairProperties(typeof(BaseStair), 0);
+            props.InputPolygon = new Poly3();
+            props.InputPolygon.Points.Add(new Vector3(0, 0, 0));
+            props.InputPolygon.Points.Add(new Vector3(4, 0, 0));
+            return new BaseStair(doc, story, props);
+        }
+
         [Fact]
         public void AStraightFlightClimbsTheStoreyInEvenSteps()
         {
             Document doc = Aec.NewDocument();
             BStory story = Aec.FirstStorey(doc);
-            BaseStairProperties props = new BaseStairProperties(typeof(BaseStair), 0);
-            props.InputPolygon = new Poly3();
-            props.InputPolygon.Points.Add(new Vector3(0, 0, 0));
-            props.InputPolygon.Points.Add(new Vector3(4, 0, 0));
-            BaseStair stair = new BaseStair(doc, story, props);
+            BaseStairProperties props;
+            BaseStair stair = StraightStair(doc, story, out props);
             doc.Insert(stair, story.CurrentFoil, Document.UndoMode.CreateItem);
 
             double rise = props.StairHeight / props.StairSteps;
@@ -47,12 +53,7 @@ namespace Brivelin.CyAEC.Tests
         public void AStairsLabelIsNamedAsAStairText()
         {
             Document doc = Aec.NewDocument();
-            BStory story = Aec.FirstStorey(doc);
-            BaseStairProperties props = new BaseStairProperties(typeof(BaseStair), 0);
-            props.InputPolygon = new Poly3();
-            props.InputPolygon.Points.Add(new Vector3(0, 0, 0));
-            props.InputPolygon.Points.Add(new Vector3(4, 0, 0));
-            BaseStair stair = new BaseStair(doc, story, props);
+            BaseStair stair = StraightStair(doc, Aec.FirstStorey(doc), out _);
             // as the stair labels itself when its document is loaded
             BStairText text = new BStairText(doc, stair, Application.ActiveView, new Brivelin.CyCore.Text.TextProperties(typeof(BStairText), 0));
 
