@@ -373,6 +373,20 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             }
         }
 
+        // The room dialog's boundary page with no detail view behind it: its reset button does nothing (it walked the
+        // boundaries of a view the page never took, a null reference).
+        [Fact]
+        public void ResettingTheRoomsWithoutADetailViewDoesNothing()
+        {
+            using (var page = new global::A.ModLinePropertyCtrl())
+            using (var form = new System.Windows.Forms.Form())
+            {
+                form.Controls.Add(page);
+                form.Show();
+                Find<Infragistics.Win.Misc.UltraButton>(page).PerformClick();
+            }
+        }
+
         // After the calculation each boundary line keeps its heat flow and its number, which the boundary legend and
         // the boundary's lettering show: 25 / 2.37 W/m into the wall inside, out of it outside (the lines handed to the
         // mesh lay 0.5 mm off the boundaries, so no line was found again: the legend showed no flows).

@@ -249,11 +249,11 @@ namespace A
     {
       // Every boundary is set to -1 first, so the rows show no room when the grid is refilled
       // below.
-      foreach (BoundaryElement boundaryElement in documentView.BoundaryElementList)
-        boundaryElement.BoundProps.RoomNumber = -1;
       PsiDetailView a = PsiDetailView.FromControl(this);
       if (a == null)
         return;
+      foreach (BoundaryElement boundaryElement in a.BoundaryElementList)
+        boundaryElement.BoundProps.RoomNumber = -1;
       ((List<L2DRoomData>) a.PsiDetailElement.PsiProps.RoomMatrix.RoomList).Clear();
       a.PsiDetailElement.PsiProps.RoomMatrix.ClearHeatFlows();
       a.PsiDetailElement.PsiProps.RoomMatrix.ClearRoomPairs();
