@@ -518,6 +518,31 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
             Assert.True(new System.IO.FileInfo(file + ".imgRes").Length > 0);
         }
 
+        // The printout of a detail with nine rooms, one more than its matrix header has cells: every room gets its row with
+        // the couplings of the first eight rooms, and the rest of the report is filled (the guard tested the row, not the
+        // column: the ninth cell of the first row threw and left the rest of the report empty).
+        [Fact]
+        public void PrintoutOfNineRoomsFillsTheMatrixAndTheRest()
+        {
+            IView view;
+            PsiDetailElement detail = Wall(out view);
+            detail.PsiProps.CalcWithMultiTemp = true;
+            detail.PsiProps.RoomMatrix.RoomList.Clear();
+            for (int r = 1; r <= 9; r++)
+            {
+                L2DRoomData room = new L2DRoomData { RoomID = r };
+                for (int c = 1; c <= 9; c++)
+                    room.HeatFlowList.Add(-0.5);
+                detail.PsiProps.RoomMatrix.RoomList.Add(room);
+            }
+            var item = new Brivelin.PlugIns.PsiTherm.Printout.PsiThermItem(detail, detail.PsiProps, view);
+
+            var lines = item.L2dCalculation.L2dMatrix.L2dMatrixLineList;
+            Assert.Equal(9, lines.Count);
+            Assert.NotEqual("", lines[8].Value8);
+            Assert.Equal(2, item.MaterialList.Count);
+        }
+
         // Writing the report over an older, longer pictures file leaves no stale bytes behind its pictures.
         [Fact]
         public void XmlReportRewritesALongerPicturesFile()

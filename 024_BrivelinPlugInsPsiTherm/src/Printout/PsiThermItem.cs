@@ -667,10 +667,9 @@ namespace Brivelin.PlugIns.PsiTherm.Printout
 
                                 for (int l2dCalcCounter = 0; l2dCalcCounter < prop.RoomMatrix.RoomList[roomIndex].HeatFlowList.Count; l2dCalcCounter++)
                                 {
-                                    // This checks the row index, not the column index, against the
-                                    // header length. Rows beyond it stay empty except for their
-                                    // name and picture.
-                                    if (roomIndex < matrixItem.L2dMatrixHeader.values.Length)
+                                    // The header has a fixed length; columns beyond it get no
+                                    // cell.
+                                    if (l2dCalcCounter < matrixItem.L2dMatrixHeader.values.Length)
                                     {
                                         // The diagonal (a room to itself) shows the localized
                                         // minus text instead of a number.
