@@ -1,4 +1,5 @@
 using System;
+using System.Drawing;
 using System.Globalization;
 using System.IO;
 using System.Linq;
@@ -384,6 +385,41 @@ namespace Brivelin.PlugIns.PsiTherm.Tests
                 form.Controls.Add(page);
                 form.Show();
                 Find<Infragistics.Win.Misc.UltraButton>(page).PerformClick();
+            }
+        }
+
+        class PaintedView : L2DView
+        {
+            public Bitmap Paint(Size size, Rectangle clip)
+            {
+                Bitmap bmp = new Bitmap(size.Width, size.Height);
+                using (Graphics g = Graphics.FromImage(bmp))
+                {
+                    g.Clear(Color.Magenta);
+                    OnPaint(new System.Windows.Forms.PaintEventArgs(g, clip));
+                }
+                return bmp;
+            }
+        }
+
+        // The room dialog's preview repainting a part away from its corner paints that part as a full repaint does (the
+        // part was drawn at the corner, and the uncovered part kept what lay there before).
+        [Fact]
+        public void PartOfThePreviewRepaintsAsTheWholeDoes()
+        {
+            IView view;
+            PsiDetailElement detail = Wall(out view);
+            using (FormModL2L dialog = new FormModL2L(detail, view))
+            using (PaintedView preview = new PaintedView { Size = new Size(120, 100) })
+            {
+                dialog.Controls.Add(preview);
+                dialog.Show();
+                Rectangle part = new Rectangle(60, 50, 60, 50);
+                using (Bitmap whole = preview.Paint(preview.Size, new Rectangle(Point.Empty, preview.Size)))
+                using (Bitmap partly = preview.Paint(preview.Size, part))
+                    for (int x = part.Left; x < part.Right; x++)
+                        for (int y = part.Top; y < part.Bottom; y++)
+                            Assert.Equal(whole.GetPixel(x, y), partly.GetPixel(x, y));
             }
         }
 

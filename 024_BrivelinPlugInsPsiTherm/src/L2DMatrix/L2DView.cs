@@ -41,16 +41,17 @@ namespace Brivelin.PlugIns.PsiTherm.L2DMatrix {
 					if (e.ClipRectangle.Width<1 || e.ClipRectangle.Height<1) {
 						return;										// invalid clipping, nothing todo...
 					}
-					// The bitmap has the clip size but is drawn at 0,0, so the control is rendered
-					// into an off-screen image and copied in one step.
+					// The bitmap has the clip size and is shifted to the clip's place, so the
+					// invalidated part is rendered into an off-screen image and copied in one step.
 					using (Bitmap bmp=new Bitmap(e.ClipRectangle.Width, e.ClipRectangle.Height)) {
 						Graphics g = Graphics.FromImage(bmp);
 						Rectangle rect = e.ClipRectangle;
+						g.TranslateTransform(-rect.X, -rect.Y);
 						using (Brush bkgBrush=new SolidBrush(Color.White)) {
 							g.FillRectangle(bkgBrush, rect);
 						}
 						viewDE.Draw(g);
-						e.Graphics.DrawImageUnscaled(bmp, 0, 0);
+						e.Graphics.DrawImageUnscaled(bmp, rect.X, rect.Y);
 					}
 				}
 			} catch (Exception exc) {
