@@ -669,10 +669,11 @@ namespace Brivelin.PlugIns.PsiTherm.Forms
                 if (adaptiveTopologyChanged == true) 
                 {
                     // The reset question is asked only after the new solver settings have already
-                    // been written to the properties. On "No" the form is reloaded from them, but
-                    // the settings themselves stay changed.
+                    // been written to the properties. On "No" the adaptive topology setting is
+                    // put back and the form is reloaded; the other settings stay changed.
                     if (!_check_ResetCalculation(ResourceHelper.GetString(ResourceHandler.IDR_CL_DLG_Default_QU_ResetCalculation)))
                    {
+                        psiDetailProps.CalcAdaptiveTopologyOptimization = !dlg.CalcAdaptiveTopOpt;
                         UpdateDialogDataResult transferResult = UpdateDialogData(false);
                         return;
                     }
