@@ -49,7 +49,8 @@ namespace Brivelin.CyMath
         
         /// <summary>
         /// Tokens are matched in this order at each position, so "atan" is only reached when "tan"
-        /// fails to match. "#" is appended as the terminator, so the last number is still flushed.
+        /// fails to match, and "/" is passed over where "/*/" matches. "#" is appended as the
+        /// terminator, so the last number is still flushed.
         /// </summary>
         private static string[] _sign = {
                  "+",   "-",   "*",   "/",   "^",   "(",   ")",
@@ -610,8 +611,9 @@ namespace Brivelin.CyMath
                         if (findIndex + _sign[sign].Length <= itemCount)
                         {
                             // Matching is case-insensitive, so "e" also means exponent and "SIN"
-                            // means sin.
-                            if (0 == string.Compare(inputStr, findIndex, _sign[sign], 0, _sign[sign].Length, true))
+                            // means sin. "/" gives way to "/*/", which starts with it.
+                            if (0 == string.Compare(inputStr, findIndex, _sign[sign], 0, _sign[sign].Length, true)
+                                && !(_divide == sign && 0 == string.Compare(inputStr, findIndex, _sign[_notsame], 0, _sign[_notsame].Length, true)))
                             {
                                 TextCalculator.CalculatingItem calItem;
 

@@ -183,6 +183,17 @@ namespace Brivelin.CyMath.Tests
             Assert.True(new Vector3(1, 0, 0).Transformed(t.Matrix).NearEqual(new Vector3(11, 0, 0)));
         }
 
+        [Fact]
+        public void TheNotEqualComparisonGivesOneForDifferentValues()
+        {
+            TextCalculatorResult result;
+            Assert.Equal(1.0, TextCalculator.Calculate("2/*/3", out result));
+            Assert.Equal(TextCalculatorResult.Ok, result);
+            Assert.Equal(0.0, TextCalculator.Calculate("3/*/3", out result));
+            Assert.Equal(TextCalculatorResult.Ok, result);
+            Assert.Equal(2.0, TextCalculator.Calculate("6/3", out result));
+        }
+
         static void AddSquare(HiddenLine.HiddenLine hl, double x, double y, double z, string tag)
         {
             Vector3 a = new Vector3(x, y, z), b = new Vector3(x + 2, y, z), c = new Vector3(x + 2, y + 2, z), d = new Vector3(x, y + 2, z);
