@@ -190,9 +190,9 @@ namespace Brivelin.CyCatalog
 		{
 			base.OnFinishingDialog(sender, e);
 
-			// Returns early only when the result is not OK and the close has not been cancelled; a
-			// cancelled close still falls through and applies the edits.
-			if (e.Result != DialogResult.OK && e.Cancel == false)
+			// Returns early when the result is not OK or the close has been cancelled; only a
+			// confirmed close applies the edits.
+			if (e.Result != DialogResult.OK || e.Cancel)
 				return;
 
 			// The edited control values must be written into the copy before listeners see it, or

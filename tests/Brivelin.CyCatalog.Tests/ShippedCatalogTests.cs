@@ -112,6 +112,36 @@ public class ShippedCatalogTests
         }
     }
 
+    private class DataNotValidated : Brivelin.CyGUI.Base.CyDialogData
+    {
+        public override void CopyValuesTo(Brivelin.CyGUI.Base.CyDialogData destination) { }
+        public override object Clone() { return new DataNotValidated { Validated = false }; }
+    }
+
+    [Fact]
+    public void TextureInfoWhoseOkIsRefusedAndThenCancelledReportsNoChange()
+    {
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+        IOManager.Initialize();
+        bool changed = false;
+        using (InfoTexture dialog = new InfoTexture(Path.Combine("Catalog", "Image", "brick.png"), "brick", null))
+        using (Timer user = new Timer { Interval = 50 })
+        {
+            dialog.ImageDataChanged += delegate { changed = true; };
+            int clicks = 0;
+            user.Tick += delegate
+            {
+                if (!dialog.Visible) return;
+                // OK, which the unvalidated data refuses, then Cancel.
+                dialog.DialogResult = clicks++ == 0 ? DialogResult.OK : DialogResult.Cancel;
+            };
+            user.Start();
+            Assert.Equal(DialogResult.Cancel, dialog.ShowDialog(new DataNotValidated()));
+            Assert.Equal(2, clicks);
+        }
+        Assert.False(changed);
+    }
+
     // As the main program's start, then a copy of the shipped Box to edit.
     private static string ShippedBoxCopy()
     {
