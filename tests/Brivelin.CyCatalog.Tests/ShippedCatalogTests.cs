@@ -142,6 +142,21 @@ public class ShippedCatalogTests
         Assert.False(changed);
     }
 
+    [Fact]
+    public void ProducerDialogShowsEachControlWithinItsGroupAndTheGroupsWithinTheDialog()
+    {
+        var producer = new Brivelin.CyGUI.Controls.CatalogTreeView.CatalogTreeNodeProducer { Country = "Germany" };
+        using (var dialog = new Brivelin.CyCatalog.ProducerCatalog.ProducerDataDlg(producer))
+        {
+            foreach (Control group in dialog.Controls.Find("m_ctlLogoGroupBox", false).Concat(dialog.Controls.Find("m_ctlGeneralGroupBox", false)))
+            {
+                Assert.True(dialog.ClientRectangle.Contains(group.Bounds), group.Name);
+                foreach (Control control in group.Controls)
+                    Assert.True(group.ClientRectangle.Contains(control.Bounds), control.Name);
+            }
+        }
+    }
+
     // As the main program's start, then a copy of the shipped Box to edit.
     private static string ShippedBoxCopy()
     {

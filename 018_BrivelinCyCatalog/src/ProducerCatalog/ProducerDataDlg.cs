@@ -273,7 +273,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
 			this.m_ctlLogoGroupBox.Controls.Add(this.m_lblCountry);
 			this.m_ctlLogoGroupBox.Location = new System.Drawing.Point(12, 305);
 			this.m_ctlLogoGroupBox.Name = "m_ctlLogoGroupBox";
-			this.m_ctlLogoGroupBox.Size = new System.Drawing.Size(340, 148);
+			this.m_ctlLogoGroupBox.Size = new System.Drawing.Size(340, 243);
 			this.m_ctlLogoGroupBox.TabIndex = 17;
 			this.m_ctlLogoGroupBox.Text = "Logo data";
 			// 
@@ -335,7 +335,7 @@ namespace Brivelin.CyCatalog.ProducerCatalog
 			// 
 			// ProducerDataDlg
 			// 
-			this.ClientSize = new System.Drawing.Size(394, 465);
+			this.ClientSize = new System.Drawing.Size(394, 560);
 			this.Controls.Add(this.m_ctlLogoGroupBox);
 			this.Controls.Add(this.m_ctlGeneralGroupBox);
 			this.Name = "ProducerDataDlg";
