@@ -164,6 +164,18 @@ namespace Brivelin.MeltaBex.Tests
         }
 
         [Fact]
+        public void ClearingOneOfTwoReferencesSharingATargetKeepsTheTarget()
+        {
+            IGeometryNode box = NewBox();
+            ISceneNodeReference first = SceneManager.CreateSceneNodeReference(box);
+            ISceneNodeReference second = SceneManager.CreateSceneNodeReference(box);
+
+            first.ReferencedNode = null;
+            Assert.Same(box, second.ReferencedNode);
+            Assert.Same(box, SceneManager.FindSceneNode(box.GUID));
+        }
+
+        [Fact]
         public void LShapedPolygonTessellatesIntoTrianglesCoveringItsArea()
         {
             IGeometryNode node = (IGeometryNode)SceneManager.CreateSceneNode("BallNode");

@@ -41,8 +41,11 @@ namespace A
         {
           ISceneNode prev = referencedNode;
           referencedNode = null;
-          // Replacing or clearing the target disposes the old one through SceneManager, so this
-          // reference owns whatever it points to.
+          // Replacing or clearing the target disposes the old one through SceneManager, unless
+          // another reference still points to it.
+          foreach( ISceneNode node in SceneManager.GetSceneNodes( false ) )
+            if( node is ISceneNodeReference && ((ISceneNodeReference)node).ReferencedNode == prev )
+              prev = null;
           SceneManager.DisposeSceneNode( prev );
         }
         referencedNode = value;
