@@ -176,6 +176,16 @@ namespace Brivelin.MeltaBex.Tests
         }
 
         [Fact]
+        public void ACloneOfAReferenceSharesItsTarget()
+        {
+            IGeometryNode box = NewBox();
+            ISceneNodeReference reference = SceneManager.CreateSceneNodeReference(box);
+
+            ISceneNodeReference copy = (ISceneNodeReference)reference.Clone(false, false);
+            Assert.Same(box, copy.ReferencedNode);
+        }
+
+        [Fact]
         public void LShapedPolygonTessellatesIntoTrianglesCoveringItsArea()
         {
             IGeometryNode node = (IGeometryNode)SceneManager.CreateSceneNode("BallNode");

@@ -65,14 +65,14 @@ namespace A
     #region ISceneNode Members
 
     /// <summary>
-    /// A reference has no children of its own; all child operations throw instead of forwarding to
-    /// the target.
+    /// A reference has no children of its own, so it counts none; all other child operations throw
+    /// instead of forwarding to the target.
     /// </summary>
     public override int ChildCount
     {
       get
       {
-        throw new BaseNotSupportedException( LN.L(241719) );
+        return 0;
       }
     }
 
