@@ -186,6 +186,14 @@ namespace Brivelin.MeltaBex.Tests
         }
 
         [Fact]
+        public void NodeMadeUnderTheDirectionalLightNameHasADirection()
+        {
+            ILightNode light = (ILightNode)SceneManager.CreateSceneNode("DirectionalLight");
+            Assert.True(light.HasDirection);
+            SceneManager.CreateDirectionalLight().CopyFrom(light, false, false);
+        }
+
+        [Fact]
         public void LShapedPolygonTessellatesIntoTrianglesCoveringItsArea()
         {
             IGeometryNode node = (IGeometryNode)SceneManager.CreateSceneNode("BallNode");

@@ -3,7 +3,7 @@ using Brivelin.MeltaBex.Public;
 namespace A
 {
 	/// <summary>
-	/// Creator class for <see cref="LightNode"/> nodes.
+	/// Creator class for <see cref="DirectionalLight"/> nodes under the directional light name.
 	/// </summary>
 	internal class LightNodeCreator : SceneNodeCreator
     {
@@ -20,8 +20,7 @@ namespace A
 		/// </summary>
 		public override string Name
 		{
-			// Registered as "DirectionalLight", although it creates a plain LightNode, which
-			// reports HasDirection as false.
+			// Registered as "DirectionalLight" and creates DirectionalLight nodes.
 			get
 			{
 				return "DirectionalLight";
@@ -37,8 +36,8 @@ namespace A
 		///</returns>
 		public override ISceneNode CreateNode()
 		{
-			// Builds the base light type rather than a DirectionalLight.
-			return new LightNode(this);
+			// Passes this creator as the node's factory.
+			return new DirectionalLight(this);
 		}
 		#endregion
 	}
