@@ -106,6 +106,25 @@ namespace Brivelin.MeltaBex.Tests
         }
 
         [Fact]
+        public void MaterialWrittenUnderANameWithoutExtensionGetsTheMaterialExtension()
+        {
+            BaseMaterialWriter writer = new BaseMaterialWriter();
+            string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
+            string named = writer.ValidateFileExtension(path);
+            try
+            {
+                Assert.True(((IMaterialWriter)writer).Write(SceneManager.DefaultMaterial, path));
+                Assert.False(File.Exists(path));
+                Assert.True(File.Exists(named));
+            }
+            finally
+            {
+                File.Delete(path);
+                File.Delete(named);
+            }
+        }
+
+        [Fact]
         public void CorruptCygFileTakesTheLoadersErrorPath()
         {
             string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".cyg");

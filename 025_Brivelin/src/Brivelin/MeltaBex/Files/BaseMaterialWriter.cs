@@ -134,7 +134,7 @@ namespace Brivelin.MeltaBex.Files
 
             //Make sure the filename has the correct extension
             //
-            string correctExtensividFilenameException = ValidateFileExtension(fileName);
+            fileName = ValidateFileExtension(fileName);
             //
             Stream fstr = null;
             //
