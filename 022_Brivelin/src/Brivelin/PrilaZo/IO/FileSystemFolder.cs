@@ -62,10 +62,10 @@ namespace Brivelin.PrilaZo.IO
             {
                 _isVirtual = true;
                 _path = string.Empty;
-                // The item's display name must be a key of specialFolderTypes. Otherwise the
-                // indexer yields null, and unboxing null to the enum throws
-                // NullReferenceException.
-                _specialFolderType = (Shell32Api.ShellSpecialFolderType)specialFolderTypes[folderItem.Name];
+                // The item's display name is looked up in specialFolderTypes. A name that is not
+                // a key there, such as Control Panel, keeps the enum's default type, Desktop.
+                object type = specialFolderTypes[folderItem.Name];
+                if (type != null) _specialFolderType = (Shell32Api.ShellSpecialFolderType)type;
             }
         }
         #endregion
